@@ -1,0 +1,86 @@
+Imports System.ServiceProcess
+Imports NTFSChangeAuditorAnalyser
+Imports NTFSSecurityManagementSuiteCommon
+''' <summary>
+''' Windows service that hosts the listener controller and the console's WCF endpoint.
+''' </summary>
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Public Class ListenerService
+    Inherits System.ServiceProcess.ServiceBase
+
+    'UserService overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    ' The main entry point for the process
+    <MTAThread()> _
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Public Shared Sub Main()
+        Dim ServicesToRun() As System.ServiceProcess.ServiceBase
+        ' A single service instance runs in this process.
+        ServicesToRun = New System.ServiceProcess.ServiceBase() {New ListenerService}
+        System.ServiceProcess.ServiceBase.Run(ServicesToRun)
+    End Sub
+
+    'Required by the Component Designer
+    Private components As System.ComponentModel.IContainer
+
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.ServiceName = "ADC Listener Service"
+    End Sub
+
+    Private Const cClassName As String = "EventListenerService.ListenerService"
+    Private m_oController As ListenerController
+    Private myThread As Threading.Thread
+    Private objWCFService As WCFService
+
+    ''' <summary>
+    ''' The WCF host closes before listening stops, so no console client is left attached to a
+    ''' stopped listener.
+    ''' </summary>
+    Protected Overloads Overrides Sub OnStop()
+        Try
+            If Not m_oController Is Nothing Then
+                If Not objWCFService Is Nothing Then
+                    objWCFService.StopService()
+                End If
+                m_oController.StopListening()
+                WriteToLog(Err.Number, "Stopped service", cClassName, "OnStop")
+            End If
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, cClassName, "OnStop")
+        End Try
+    End Sub
+    ''' <summary>
+    ''' This only logs and calls the base method. OnStop is not called from here.
+    ''' </summary>
+    Protected Overrides Sub OnShutdown()
+        WriteToLog(Err.Number, "Shutting down", cClassName, "OnShutdown")
+        MyBase.OnShutdown()
+    End Sub
+    Protected Overrides Sub OnCustomCommand(ByVal command As Integer)
+        WriteToLog(Err.Number, "OnCustomCommand", cClassName, "OnCustomCommad")
+        MyBase.OnCustomCommand(command)
+    End Sub
+    ''' <summary>
+    ''' ServiceName is replaced after InitializeComponent. It must stay equal to the name
+    ''' ProjectInstaller registers, "NTFS Listener Service".
+    ''' </summary>
+    Public Sub New()
+        ' This call is required by the Windows Form Designer.
+        InitializeComponent()
+        ' Add any initialization after the InitializeComponent() call.
+        Me.ServiceName = "NTFS Listener Service"
+        m_oController = New ListenerController()
+    End Sub
+
+End Class

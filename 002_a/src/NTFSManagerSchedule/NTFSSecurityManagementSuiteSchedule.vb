@@ -1,0 +1,360 @@
+#Region "Imports"
+
+Imports vb = Microsoft.VisualBasic
+Imports System
+Imports System.Data.SqlClient
+Imports System.Drawing
+Imports System.Runtime.InteropServices
+Imports System.IO
+Imports Microsoft.Win32
+Imports System.Security.Principal
+Imports System.Security.AccessControl
+Imports System.Collections.Generic
+Imports NTFSAuditorManager
+Imports NTFSSecurityManagementSuiteCommon
+Imports Pelvera.ReportServices
+
+#End Region
+
+Namespace NTFSManagerSchedule
+Partial Friend Class NTFSSecurityManagementSuiteSchedule
+    Inherits System.Windows.Forms.Form
+
+#Region "Variables"
+
+    Dim y As Boolean
+    Dim z As String
+    Dim aa As Object
+    Dim ab As Boolean
+    Dim ac As Object
+    Dim ae As NTFSAuditorManager.DataHandler
+    Dim ai As Boolean
+    Dim Bf09OZ As String
+    Dim VrvXX As FennodexProgressControl
+    Dim ci5Zn As Short
+    Dim IE2ylZ As Boolean
+    Dim am As Boolean
+
+    Public WithEvents fennodexProgBar As System.Windows.Forms.DataGridView
+    Public WithEvents txtFolderName As System.Windows.Forms.TextBox
+    Public WithEvents txtStatus As System.Windows.Forms.TextBox
+    Public WithEvents LblStatus As System.Windows.Forms.Label
+
+#End Region
+
+    Private Sub NTFSSecurityManagementSuiteSchedule_CheckDb(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+
+        y = False
+        ab = True
+        ai = True
+        ci5Zn = 0
+
+        ae.CheckDb("ViewReport")
+
+        Bf09OZ = Command()
+
+        Text = "PelveraNTFSSecurityManagementSuite - Task Scheduler - " & Bf09OZ
+
+        If Not TaskExists() Then
+            ab = False
+            Exit Sub
+        End If
+
+        Dim bIsRestore As Boolean
+        Dim sDBType As String = String.Empty
+
+        bIsRestore = False
+
+        If Len(Dir(mGlob.CurrentPath("Schedules.XML"))) = 0 Then
+            Call WriteToLogFile(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), 0, "Could not find the Schedule database information(XML).", "Schedule", "form_load", Nothing)
+            ab = False
+            Exit Sub
+        End If
+
+        sDBType = FindTaskBackEndDB(mGlob.CurrentPath("Schedules.XML"), Bf09OZ, bIsRestore)
+
+        If String.IsNullOrEmpty(sDBType) Then
+            ab = False
+            Exit Sub
+        End If
+
+        If Len(Dir(System.IO.Path.Combine(mGlob.CurrentPath("Settings"), "SQLServerDetails.xml"))) = 0 Then
+            Call WriteToLogFile(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), 0, "Could not find the Schedule database information(XML).", "Schedule", "form_load", Nothing)
+            ab = False
+            Exit Sub
+        End If
+
+        Dim sDBname As String
+
+        Dim bUseSQLAuthentication As Boolean = False
+
+        If sDBType = "MDB" Then
+            BackEndDatabase = 0
+        Else
+            BackEndDatabase = 1
+        End If
+
+        If BackEndDatabase = 1 Then
+            ADConnectionManager.BackEndDatabase = 1
+
+            If bIsRestore = True Then
+                ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.SQLDatabaseRestore
+            Else
+                ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.SQLDatabaseBackup
+            End If
+
+            sDBname = FindDatabase(System.IO.Path.Combine(mGlob.CurrentPath("Settings"), "SQLServerDetails.xml"), bUseSQLAuthentication, SQLServerName, SQLServerUserName)
+
+            If bUseSQLAuthentication = True Then
+                CurrentAuthMode = 0
+            Else
+                CurrentAuthMode = 1
+                SQLServerUserPassword = ProfileManagment.GetPasswordForProfile(SQLServerUserName)
+            End If
+
+        End If
+
+
+        If BackEndDatabase = 0 Then
+            If Len(Dir(mGlob.CurrentPath("NTFSManagerInfo.src"), vbNormal)) = 0 Then
+                Call WriteToLogFile(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), 0, "Could not find the Schedule information database.", "Schedule", "form_load", Nothing)
+                ab = False
+                Exit Sub
+            End If
+        End If
+
+        LblStatus.Text = "Initializing..."
+
+        txtStatus.Text = "Initializing..."
+
+        ADConnectionManager.BackEndDatabase = BackEndDatabase
+        ADConnectionManager.SQLServerName = SQLServerName
+        ADConnectionManager.SQLServerUserName = SQLServerUserName
+        ADConnectionManager.SQLServerUserPassword = SQLServerUserPassword
+        ADConnectionManager.CurrentAuthMode = CurrentAuthMode
+
+        If BackEndDatabase = 0 Then
+            If OpenRecordBase("Select * from tblScheduleMain where lcase(TaskName) = " & Quotes(LCase(Bf09OZ)), mGlob.CurrentPath("NTFSManagerInfo.src")) = False Then
+                End
+            End If
+        Else
+            If OpenRecordBase("Select * from [" & ADConnectionManager.GetSQLTablesName & "InfotblScheduleMain] where LOWER(TaskName) = " & Quotes(LCase(Bf09OZ)), ADConnectionManager.GetSQLDBName) = False Then
+                End
+            End If
+        End If
+
+        If BackEndDatabase = 0 Then
+            aa = vb.CreateObject("ADODB.Connection")
+            ac = vb.CreateObject("ADODB.Recordset")
+            aa.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src"))
+            ac.CursorLocation = 3
+            ac.Open("Select * from tblScheduleMain where lcase(TaskName) = " & Quotes(LCase(Bf09OZ)), aa, 2, 3)
+        Else
+            If OpenDBConnectionEx(aa, ADConnectionManager.GetSQLDBName) = True Then
+                Call OpenRecordsetEx_WithLocation(aa, ac, "Select * from [" & ADConnectionManager.GetSQLTablesName & "InfotblScheduleMain] where LOWER(TaskName) = " & Quotes(LCase(Bf09OZ)), CursorLocationEnum.adUseClient)
+            Else
+                End
+            End If
+        End If
+
+        z = ac("TaskType").value
+
+        ac.Close()
+
+        If z = "Grant Permissions" Then
+
+            Call PrepareGrantPermission(Bf09OZ, mGlob.CurrentPath("NTFSManagerInfo.src"), ci5Zn, IE2ylZ, am)
+        ElseIf z = "Revoke Permissions" Then
+
+            Call PrepareGrantPermission(Bf09OZ, mGlob.CurrentPath("NTFSManagerInfo.src"), ci5Zn, IE2ylZ, am)
+
+        End If
+
+        If ci5Zn = 0 Then
+
+            If BackEndDatabase = 0 Then
+                ac.Open("Select * From tblSchedules Where lcase(TaskName) = " & Quotes(LCase(Bf09OZ)), aa, 2, 3)
+            Else
+                Call OpenRecordsetEx_WithLocation(aa, ac, "Select * From [" & ADConnectionManager.GetSQLTablesName & "InfotblSchedules] Where LOWER(TaskName) = " & Quotes(LCase(Bf09OZ)), CursorLocationEnum.adUseClient)
+            End If
+
+            If ac.EOF Then
+                NTFSSecurityManagementSuiteSchedule_UnloadForm(Me, New FormClosedEventArgs(CloseReason.UserClosing))
+                End
+            End If
+
+            VrvXX = New FennodexProgressControl
+
+            VrvXX.Initialize()
+            VrvXX.Maximum = ac.recordcount * 2
+
+            ac.Close()
+
+
+            txtStatus.Visible = False
+            txtFolderName.Visible = False
+            fennodexProgBar.Visible = True
+            LblStatus.Visible = True
+
+        ElseIf ci5Zn = 1 Or ci5Zn = 2 Then
+            txtStatus.Text = ""
+            txtFolderName.Text = ""
+            txtStatus.Visible = True
+            txtFolderName.Visible = True
+            LblStatus.Visible = False
+
+            VrvXX = New FennodexProgressControl
+
+            VrvXX.Initialize()
+            VrvXX.Maximum = 6
+            Show()
+            Refresh()
+            BringToFront()
+        End If
+
+    End Sub
+
+
+    Function ProgramFilePath(ByRef AStr_FileName As String, Optional ByVal IncludeBackSlash As Boolean = True) As String
+        If (IncludeBackSlash = True) Then
+            ProgramFilePath = Application.StartupPath & IIf(Strings.Right(Application.StartupPath, 1) <> "\", "\", "") & AStr_FileName
+        Else
+            ProgramFilePath = Application.StartupPath & AStr_FileName
+        End If
+    End Function
+
+    Private Sub NTFSSecurityManagementSuiteSchedule_UnloadForm(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+
+        CloseRecordset(ac, True)
+        CloseConnection(aa)
+
+    End Sub
+
+#Region "Shared Folder List"
+
+    Private Function PrepareRevokeSharedFoldersList(ByVal AStr_ReportID As String, ByVal AStr_TaskName As String, ByVal AStr_DatabasePath As String, ByRef AByRef_ArrayList As Object, ByVal TargetServer As String) As Boolean
+
+        Dim bOpenConnection As Object = Nothing
+        Dim bOpenRecordSet As Object = Nothing
+        Dim iIndex As Short
+        Dim blnData As Boolean
+
+        Try
+            If BackEndDatabase = 0 Then
+                bOpenConnection = vb.CreateObject("ADODB.Connection")
+                bOpenConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & AStr_DatabasePath)
+            Else
+                OpenDBConnectionEx(bOpenConnection, AStr_DatabasePath)
+            End If
+
+            blnData = False
+
+            If bOpenConnection.State Then
+                If BackEndDatabase = 0 Then
+                    bOpenRecordSet = vb.CreateObject("ADODB.Recordset")
+                    bOpenRecordSet.CursorLocation = 3
+                    bOpenRecordSet.Open("Select [Folder Path] from [tblRevokeManagerSharedFoldersList] where [ReportID] = " & Quotes(AStr_ReportID) & " And [TaskName] = " & Quotes(AStr_TaskName), bOpenConnection, 0, 1)
+                Else
+                    Call OpenRecordsetEx_WithLocation(bOpenConnection, bOpenRecordSet, "Select [Folder Path] from [" & ADConnectionManager.GetSQLTablesName & TargetServer & "tblRevokeManagerSharedFoldersList] where [ReportID] = " & Quotes(AStr_ReportID) & " And [TaskName] = " & Quotes(AStr_TaskName), CursorLocationEnum.adUseClient)
+
+                End If
+
+
+                If bOpenRecordSet.State Then
+                    If Not bOpenRecordSet.EOF Then
+                        ReDim AByRef_ArrayList(bOpenRecordSet.recordcount - 1)
+
+                        blnData = True
+                    End If
+
+                    iIndex = -1
+
+                    Do While Not bOpenRecordSet.EOF
+                        iIndex = iIndex + 1
+                        AByRef_ArrayList(iIndex) = bOpenRecordSet("Folder Path").Value
+                        bOpenRecordSet.MoveNext()
+                    Loop
+
+                    ' //close the recordset
+                    bOpenRecordSet.Close()
+                End If
+
+                ' //close the connection
+                bOpenConnection.Close()
+            End If
+
+            Return blnData
+
+        Catch e As Exception
+            Call WriteToLogFile(ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), vb.Err.Number, vb.Err.Description, "Schedule", "PrepareRevokeSharedFoldersList", Nothing)
+        Finally
+            bOpenRecordSet = Nothing
+            bOpenConnection = Nothing
+        End Try
+    End Function
+
+    Private Function PrepareSharedFoldersList(ByVal AStr_ReportID As String, ByVal AStr_TaskName As String, ByVal AStr_DatabasePath As String, ByRef AByRef_ArrayList As Object, ByVal TargetServer As String) As Boolean
+
+        Dim bOpenConnection As Object = Nothing
+        Dim bOpenRecordSet As Object = Nothing
+        Dim iIndex As Short
+        Dim blnData As Boolean
+
+        Try
+            If BackEndDatabase = 0 Then
+                bOpenConnection = vb.CreateObject("ADODB.Connection")
+                bOpenConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & AStr_DatabasePath)
+            Else
+                OpenDBConnectionEx(bOpenConnection, AStr_DatabasePath)
+            End If
+
+            blnData = False
+
+            If bOpenConnection.State Then
+                If BackEndDatabase = 0 Then
+                    bOpenRecordSet = vb.CreateObject("ADODB.Recordset")
+                    bOpenRecordSet.CursorLocation = 3
+                    bOpenRecordSet.Open("Select [Folder Path] from [tblManagerSharedFoldersList] where [ReportID] = " & Quotes(AStr_ReportID) & " And [TaskName] = " & Quotes(AStr_TaskName), bOpenConnection, 0, 1)
+                Else
+                    Call OpenRecordsetEx_WithLocation(bOpenConnection, bOpenRecordSet, "Select [Folder Path] from [" & ADConnectionManager.GetSQLTablesName & TargetServer & "tblManagerSharedFoldersList] where [ReportID] = " & Quotes(AStr_ReportID) & " And [TaskName] = " & Quotes(AStr_TaskName), CursorLocationEnum.adUseClient)
+                End If
+
+
+                If bOpenRecordSet.State Then
+                    If Not bOpenRecordSet.EOF Then
+                        ReDim AByRef_ArrayList(bOpenRecordSet.recordcount - 1)
+
+                        blnData = True
+                    End If
+
+                    iIndex = -1
+
+                    Do While Not bOpenRecordSet.EOF
+                        iIndex = iIndex + 1
+                        AByRef_ArrayList(iIndex) = bOpenRecordSet("Folder Path").Value
+                        bOpenRecordSet.MoveNext()
+                    Loop
+
+                    ' //close the recordset
+                    bOpenRecordSet.Close()
+                End If
+
+                ' //close the connection
+                bOpenConnection.Close()
+            End If
+
+            Return blnData
+
+        Catch e As Exception
+            Call WriteToLogFile(ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), vb.Err.Number, vb.Err.Description, "Schedule", "PrepareSharedFoldersList", Nothing)
+        Finally
+            bOpenRecordSet = Nothing
+
+            bOpenConnection = Nothing
+        End Try
+    End Function
+
+#End Region
+
+End Class
+End Namespace

@@ -1,0 +1,373 @@
+Option Strict Off
+Option Explicit On
+Imports Microsoft.VisualBasic
+Imports System
+Imports VB = Microsoft.VisualBasic
+
+Partial Public Class BuiltinReports
+    ''' <summary>
+    ''' ALLOW and DENY are appended to the account SID to form keys into the permissions dictionary.
+    ''' </summary>
+    Public Const ALLOW As String = "$Allow"
+
+    ''' <summary>
+    ''' Builds one report row for a single account SID: resolves its allow and deny rights, adds
+    ''' implicit owner and administrator rights, looks up the account status, and stores the row
+    ''' through [Of].
+    ''' </summary>
+    Private Sub r2rZeZ(ByVal permissions As Dictionary(Of String, String), ByVal domainName As String, ByRef accountSid As String, ByRef shareName As String, ByRef folderName As String, ByRef folderPath As String, ByRef permissionType As String, _
+        ByRef accounts As Dictionary(Of String, String), ByRef ownerName As String)
+        '**********************************************************************************
+        'Routine Name	:	StoreSpecificEffectivePermissionForUserInVulnerabilities
+        '**********************************************************************************
+        Dim connectFlag As Boolean
+        Dim credentialsChanged As Boolean
+        Dim aceFlag As Boolean
+        Dim domainPrefix As String
+
+        Dim connectionStatus As HfayH.oBU8f.r
+        Dim accountStatus As NTFSSecurityManagementSuiteCommon.AccountObjectStatus
+        Dim retryConnectInfo As Object
+        Dim connectionObject As Object
+        Dim permissionList() As String
+        Dim loginStatus As Object
+        Dim accountStatusText As String
+
+        Dim allowPermissions As String = String.Empty
+        Dim allowNIPermissions As String
+        Dim effectivePermissions As String
+        Dim combinedPermissions As String
+        Dim tempBuilder As New System.Text.StringBuilder
+        Dim denyPermissions As String = String.Empty
+        effectivePermissions = String.Empty
+        allowNIPermissions = String.Empty
+        Dim denyNIPermissions As String = String.Empty
+        combinedPermissions = String.Empty
+        domainPrefix = String.Empty
+        connectFlag = False
+        aceFlag = False
+        connectionObject = Nothing
+        retryConnectInfo = Nothing
+        Dim objectType As String
+        Dim tempText1 As String
+        Dim tempText2 As String
+        Dim accountPath As String
+        Dim connectionContext As Object = Nothing
+        tempText1 = String.Empty
+        tempText2 = String.Empty
+        accountPath = String.Empty
+        accountStatus = Nothing
+        accountStatusText = String.Empty
+        objectType = String.Empty
+
+
+        Try
+            jo(folderPath, objectType)
+
+            allowPermissions = String.Empty
+            denyPermissions = String.Empty
+            effectivePermissions = String.Empty
+
+            ' Accounts not in the accounts dictionary are skipped silently, so no row is written
+            ' for them.
+            If accounts.ContainsKey(accountSid) = False Then
+                Exit Sub
+            End If
+
+            ' TryGetValue sets the output to Nothing when a key is missing, so every one of the
+            ' four lists may arrive empty.
+            permissions.TryGetValue(accountSid + ALLOW, allowPermissions)
+            permissions.TryGetValue(accountSid + DENY, denyPermissions)
+
+            permissions.TryGetValue(accountSid + "$AllowNI", allowNIPermissions)
+            permissions.TryGetValue(accountSid + "$DenyNI", denyNIPermissions)
+
+            allowPermissions = MkTdbZ(allowPermissions)
+            denyPermissions = MkTdbZ(denyPermissions)
+            allowNIPermissions = MkTdbZ(allowNIPermissions)
+            denyNIPermissions = MkTdbZ(denyNIPermissions)
+
+            AZUR7(allowPermissions, denyPermissions, effectivePermissions)
+
+            allowNIPermissions = allowNIPermissions + effectivePermissions
+
+            AZUR7(allowNIPermissions, denyNIPermissions, combinedPermissions)
+
+            combinedPermissions = MkTdbZ(combinedPermissions)
+
+            effectivePermissions = ""
+            effectivePermissions = effectivePermissions + combinedPermissions
+            effectivePermissions = MkTdbZ(effectivePermissions)
+            Dim permissionText As System.Text.StringBuilder
+            Dim index As Integer
+
+            ' An invalid SID string throws here, which is logged by the Catch block, and no row is
+            ' stored.
+            Dim securityIdentifier As System.Security.Principal.SecurityIdentifier = New System.Security.Principal.SecurityIdentifier(accountSid)
+            permissionText = New System.Text.StringBuilder
+            Dim serverName As String
+            Dim accountType As String
+            Dim accountName As String
+            accountName = String.Empty
+            accountType = String.Empty
+            serverName = String.Empty
+
+            Me.iw(securityIdentifier, AssignedServerName, accountName, accountType, "")
+
+            If accountType = "User" Then
+
+                If IsMemberOfAdminstrator(accountName) Then
+                    effectivePermissions = effectivePermissions & "Read Permissions#Change Permissions#"
+
+                End If
+
+                If String.Equals(accountName, ownerName, StringComparison.InvariantCultureIgnoreCase) Then
+                    effectivePermissions = effectivePermissions & "Read Permissions#Change Permissions#"
+                End If
+
+            End If
+
+            If accountType = "User" Then
+                Dim isLocalBinding As Boolean
+                Dim reportObject As Object
+                Dim domainParts() As String
+                Dim connectInfo As Object
+                If Not String.IsNullOrEmpty(domainName) Then
+
+                    reportObject = CreateObject("NTFSSecAuditorRPT.ARKStandardReports")
+
+                    reportObject.WndHandle = 0
+                    reportObject.ErrorLogFileName = CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")
+
+                    reportObject.DBFileName = CurrentPath("Reports")
+
+                    ' Takes the part before the first backslash and drops its first character,
+                    ' e.g. "ACORP\svc" gives "CORP". A leading backslash gives an empty first
+                    ' part, which is skipped.
+                    domainParts = domainName.Split(CChar("\"))
+                    If domainParts.Length > 0 AndAlso String.IsNullOrEmpty(domainParts(0)) = False Then
+                        domainPrefix = domainParts(0).Remove(0, 1)
+                    End If
+
+                    AssignedDomainName = domainName
+
+                    ' Stored credentials are cleared so that values from an earlier call are not
+                    ' reused for this domain.
+                    OnDZoZ = String.Empty
+                    LfNrPZ = String.Empty
+
+                    serverName = GetServerNameFromUNCPath(folderPath)
+
+                    reportObject.GetDCName(domainName, serverName, AssignedDomainController)
+
+                    reportObject = Nothing
+
+                    ' Removes the leading "\\" from the controller name, e.g. "\\DC01" becomes
+                    ' "DC01".
+                    AssignedDomainController = AssignedDomainController.Replace("\\", "").Trim()
+                    If AssignedDomainController = String.Empty Then
+                        WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", _
+                       "StoreSpecificEffectivePermissionForUserInVulnerabilities")
+
+                    End If
+                End If
+
+                connectionStatus = HfayH.oBU8f.r.ConMGRConnectionStatusNotConnected
+                connectFlag = True
+                If IsInteractive = "Y" Then
+                    If Not String.IsNullOrEmpty(AssignedDomainName) Then
+                        NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetUserNamePasswordForDomain(AssignedDomainName, OnDZoZ, LfNrPZ)
+                        isLocalBinding = NTFSSecurityManagementSuiteCommon.ADConnectionManager.IsLocalBinding
+                    End If
+                    ' This uses "And", not "AndAlso", so HasRights is always evaluated. The
+                    ' connection manager is used only when there are no rights and no stored
+                    ' credentials.
+                    If HasRights("") = False And String.IsNullOrEmpty(OnDZoZ) = True And String.IsNullOrEmpty(LfNrPZ) = True Then
+                        loginStatus = xW9ZbZ.GetConnectionStatus(AssignedDomainName)
+                        connectInfo = Nothing
+                        If xW9ZbZ.GetConnectionObject(AssignedDomainName, connectInfo) Then
+                            OnDZoZ = connectInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyUserName)
+                            LfNrPZ = connectInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyPassword)
+                            connectInfo = Nothing
+                        End If
+                        ' If the login was cancelled, no connection is attempted.
+                        If Not (loginStatus = HfayH.oBU8f.ZFuRS.ConMGRPropertyLoginCanceled) Then
+                            bStHM = HfayH.HYMIw.ConnectToComputer(xW9ZbZ, AssignedDomainName, AssignedDomainController, "root\cimv2", OnDZoZ, LfNrPZ, connectionObject, connectFlag, MainWindowHandle, connectionStatus, credentialsChanged, connectionContext, isLocalBinding)
+                            ' The connection step may replace the credentials, so they are read
+                            ' again from the connection manager.
+                            If credentialsChanged = True Then
+                                If xW9ZbZ.GetConnectionObject(AssignedDomainName, retryConnectInfo) Then
+                                    OnDZoZ = retryConnectInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyUserName)
+                                    LfNrPZ = retryConnectInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyPassword)
+                                    retryConnectInfo = Nothing
+                                End If
+                            End If
+                        End If
+
+                    Else
+                        bStHM = True
+                    End If
+
+                Else
+                    ' yASZeZ is assigned only in non-interactive mode. In interactive mode it
+                    ' keeps whatever value it already had.
+                    yASZeZ = HasRights("")
+                End If
+
+
+                If Not String.IsNullOrEmpty(AssignedDomainController) Then
+
+                    jg(accountName, accountPath)
+                    If Not String.IsNullOrEmpty(accountPath) Then
+                        ' When yASZeZ is set, the status lookup gets an empty user name and
+                        ' password instead of the stored ones.
+                        If yASZeZ Then
+                            accountStatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(accountPath, "", "", False, Nothing, Nothing)
+                        Else
+                            accountStatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(accountPath, OnDZoZ, LfNrPZ, False, Nothing, Nothing)
+                        End If
+
+                        accountStatusText = accountStatus.GetAccountStatus(False, 0)
+                        If String.IsNullOrEmpty(accountStatusText) = False Then
+                            ' An example result is "User (Disabled)". An empty status is reported
+                            ' as "User (Active)".
+                            accountStatusText = accountType & " (" & accountStatusText & ")"
+                        Else
+                            accountStatusText = accountType & " (Active)"
+                        End If
+                    End If
+                End If
+
+            End If
+
+            effectivePermissions = MkTdbZ(effectivePermissions)
+
+            permissionList = Split(effectivePermissions, "#")
+            If uqT7lZ(permissionList) = False Then
+                For index = 0 To permissionList.Length - 1
+                    If String.IsNullOrEmpty(permissionList(index)) = False Then
+                        If String.IsNullOrEmpty(permissionText.ToString()) = False Then
+                            ' Each right goes on its own line followed by a space, e.g.
+                            ' "Read#Write#" becomes "Read " & vbCrLf & "Write " & vbCrLf.
+                            permissionText.Append(permissionList(index)).Append(" ").Append(vbCrLf)
+                        Else
+                            permissionText.Append(permissionList(index)).Append(" ").Append(vbCrLf)
+                        End If
+                    End If
+                Next
+            End If
+            ' For an unresolved account, the status column shows the account name instead of a
+            ' status.
+            If String.Equals(accountName, UNKNOWN_ACCOUNT, StringComparison.InvariantCultureIgnoreCase) Then
+                accountStatusText = accountName
+            End If
+            If jc(permissionList) = True Then
+            End If
+            ' When uqT7lZ holds for the list, the row stores "Full control" instead of the
+            ' individual rights.
+            If uqT7lZ(permissionList) Then
+
+                ' accountStatusText is passed as the optional accountType argument, so it lands in
+                ' the "Account Type" column.
+                [Of](MtFKiZ, AssignedServerName, shareName, folderName, folderPath, accountName, "Full control", "", "", permissionType, "", "", "", False, objectType, , accountStatusText)
+            Else
+                [Of](MtFKiZ, AssignedServerName, shareName, folderName, folderPath, accountName, permissionText.ToString, "", "", permissionType, "", "", "", False, objectType, , accountStatusText)
+
+            End If
+
+
+        Catch ex As Exception
+
+            ' All failures end here. Err carries the details, and nothing is rethrown to the
+            ' caller.
+            WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreSpecificEffectivePermissionForUserInVulnerabilities")
+
+        End Try
+
+    End Sub
+    'Added for storing effective permission
+
+    Private Function [Of](ByVal tableName As String, ByVal hostName As String, ByVal shareName As String, ByVal folderName As String, ByVal folderPath As String, ByVal accountName As String, ByVal permissions As String, ByVal extraValue1 As String, _
+        ByVal extraValue2 As String, ByVal permissionType As String, ByVal members As String, ByVal memberType As String, ByVal subGroupMembers As String, ByVal trimPath As Boolean, ByVal objectType As String, Optional ByVal reservedValue As String = "", Optional ByVal accountType As String = "") As Boolean
+        '**********************************************************************************
+        'Routine Name	:	StoreFolderSecuirtyForEffectiveInVulnerabilities
+        '**********************************************************************************
+        Dim isStored As Boolean = False
+        Dim connection As Object = Nothing
+        Dim recordset As Object = Nothing
+        Dim sqlQuery As String = String.Empty
+        Dim storedPath As String = String.Empty
+        Try
+            ' Only the MS Access backend writes the row here. Other backends go through oh, which
+            ' receives the untrimmed folderPath.
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DatabaseAs.MSAccess Then
+                jp(folderPath, storedPath, trimPath)
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DatabaseAs.MSAccess Then
+                    If trimPath = True Then
+                        ' Paths longer than 240 characters are shortened only for Access, and only
+                        ' when trimPath is True.
+                        If storedPath.Length > 240 Then
+                            If storedPath.Length > 240 Then
+                                storedPath = CreateTrimmedPath(storedPath)
+                            End If
+                        End If
+                    End If
+                End If
+                If NTFSSecurityManagementSuiteCommon.mGlob.OpenConnection(connection, CurrentPath(DatabaseName)) Then
+                    ' "1=2" matches no rows. The empty recordset only supplies the table schema
+                    ' for AddNew.
+                    sqlQuery = "SELECT * FROM " & tableName & " Where 1=2"
+                    If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordSet(recordset, sqlQuery, connection, NTFSSecurityManagementSuiteCommon.mGlob.CursorTypeEnum.adOpenForwardOnly, NTFSSecurityManagementSuiteCommon.mGlob.LockTypeEnum.adLockOptimistic, NTFSSecurityManagementSuiteCommon.mGlob.CursorLocationEnum.adUseClient) Then
+                        recordset.AddNew()
+                        recordset("Host Name") = hostName
+                        recordset("SecShareName") = shareName
+                        recordset("SecFolderName") = folderName
+                        recordset("SecFolderPath") = storedPath
+                        ' extraValue1, extraValue2 and reservedValue are not written in this
+                        ' branch.
+                        recordset("User/Group Name") = accountName
+                        recordset("Effective Permissions") = permissions
+                        recordset("Account Type") = accountType
+                        recordset("Type (Inherited & Explicit)") = permissionType
+                        recordset("Members") = members
+                        recordset("Member Type") = memberType
+                        recordset("Sub-Group Members") = subGroupMembers
+                        recordset("Object Type") = objectType
+                        If Err.Number Then
+                            isStored = False
+                            recordset.CancelUpdate()
+                            WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFolderSecuirty-Storedata")
+                        End If
+                        recordset.Update()
+                        isStored = True
+                    End If
+                    NTFSSecurityManagementSuiteCommon.mGlob.CloseRecordset(recordset, True)
+                End If
+
+                ' The connection is closed even when OpenConnection failed.
+                NTFSSecurityManagementSuiteCommon.mGlob.CloseConnection(connection)
+
+
+            Else
+                ' oh takes accountType before permissionType, unlike this function's parameter
+                ' order.
+                isStored = oh(tableName, hostName, shareName, folderName, folderPath, accountName, permissions, extraValue1, extraValue2, accountType, permissionType, members, memberType, subGroupMembers, trimPath, objectType)
+
+            End If
+        Catch ex As Exception
+            WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFolderSecuirtyForEffectiveInVulnerabilities")
+
+        Finally
+            connection = Nothing
+
+            recordset = Nothing
+
+            storedPath = Nothing
+        End Try
+        ' Returns False when the connection or recordset did not open, or when an exception was
+        ' caught.
+        Return isStored
+
+    End Function
+
+End Class

@@ -1,0 +1,638 @@
+using System;
+using System.Windows.Forms;
+using zrtMD;
+using NTFSSecurityManagementSuiteCommon;
+using System.Data;
+using DocumentFormat.OpenXml;
+using System.Runtime.CompilerServices;
+
+namespace NTFSSECURITYMANAGEMENTSUITE
+{
+	public partial class frmGrantPermissionWizard :System.Windows.Forms.Form
+	{
+		/// <summary>
+		/// Adds the typed UNC path to the folder list. Any failed check shows a message and returns
+		/// with the typed text left in the box so it can be corrected.
+		/// </summary>
+		private void frmGrantPermissionWizard_cmdAddFolder_Click(System.Object eventSender, System.EventArgs eventArgs)
+		{
+			bool bAddedFromLocalComputer = false;
+			Microsoft.VisualBasic.CompilerServices.ProjectData.ClearProjectError();
+			try
+			{
+				string strComputerName = string.Empty;
+				string domainName;
+				string userName;
+				string strPassword = string.Empty;
+				userName = string.Empty;
+				string strPath;
+				object response = null;
+				domainName = string.Empty;
+				strPath = Microsoft.VisualBasic.Strings.Trim(txtFolderPath.Text);
+				elc = false;
+
+				// A trailing backslash is dropped before validation and the duplicate check, so
+				// both see one form. For example, "\\srv\share\" becomes "\\srv\share".
+				if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.CompilerServices.Conversions.ToChar(Microsoft.VisualBasic.Strings.Right(strPath, 1))), "\\", false) == 0)
+				{
+					strPath = Microsoft.VisualBasic.Strings.Mid(strPath, Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(1), Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(Microsoft.VisualBasic.Strings.Len(strPath) - 1));
+				}
+				// The path is passed by ref, so the validator may rewrite strPath before it is
+				// used below.
+				if (!ah.IsValidUNCPath(ref strPath))
+				{
+					Microsoft.VisualBasic.Interaction.MsgBox("The share/folder UNC path is incorrect.", Microsoft.VisualBasic.MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap);
+
+					return;
+				}
+
+				// ListItemPresent takes the list view by ref, so a local copy is passed and then
+				// written back to the field.
+				System.Windows.Forms.ListView folderList = lvwFolders;
+				bool itemPresent = ah.ListItemPresent(ref folderList, ref strPath);
+				lvwFolders = folderList;
+				if (itemPresent)
+				{
+					Microsoft.VisualBasic.Interaction.MsgBox("The specified share/folder UNC path already exists in the list.", Microsoft.VisualBasic.MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap);
+
+					return;
+				}
+
+				string userAccount = string.Empty;
+				if (!mGlob.GB_FullVersion && ah.GetComputerNameFromUncPath(strPath, ref strComputerName))
+				{
+					// Fills domainName and userAccount. On failure, response may carry error
+					// details for the message below.
+					if (ah.GetComputerDomainName(strComputerName, null, null, true, Handle.ToInt32(), ref domainName, ref userAccount, ref response))
+					{
+						if (ah.ISEmpty(domainName))
+						{
+							Microsoft.VisualBasic.Interaction.MsgBox("Unable to determine the domain to which the computer belongs.", Microsoft.VisualBasic.MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap);
+
+							return;
+						}
+					}
+					else
+					{
+						// strPassword holds the error text shown to the user. This default is kept
+						// when no response object came back.
+						strPassword = "An unknown error occurred.";
+						if (!Microsoft.VisualBasic.Information.IsNothing(RuntimeHelpers.GetObjectValue(response)))
+						{
+							var _with1 = response;
+							// The error text is read late-bound from element 1 of the response
+							// object.
+							strPassword = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.CompilerServices.NewLateBinding.LateIndexGet(_with1, new object[] {
+								Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(1)
+							}, null));
+							response = null;
+						}
+						Microsoft.VisualBasic.Interaction.MsgBox("Unable to determine domain name to which the computer belongs." + Environment.NewLine + Environment.NewLine + "The following error occurred while connecting to " + Microsoft.VisualBasic.Strings.Trim(strComputerName) + ":" + Environment.NewLine + strPassword, Microsoft.VisualBasic.MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap);
+
+						return;
+					}
+				}
+				if (ah.GetComputerNameFromUncPath(strPath, ref strComputerName))
+				{
+					if (ah.GetComputerDomainName(strComputerName, null, null, true, Handle.ToInt32(), ref domainName, ref userAccount, ref response))
+					{
+						if (ah.ISEmpty(domainName))
+						{
+							Microsoft.VisualBasic.Interaction.MsgBox("Unable to determine the domain to which the computer belongs.", Microsoft.VisualBasic.MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap);
+							return;
+						}
+					}
+					else
+					{
+						strPassword = "An unknown error occurred.";
+						if (!Microsoft.VisualBasic.Information.IsNothing(RuntimeHelpers.GetObjectValue(response)))
+						{
+							var _with2 = response;
+							strPassword = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.CompilerServices.NewLateBinding.LateIndexGet(_with2, new object[] { Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(1) }, null));
+							response = null;
+						}
+						Microsoft.VisualBasic.Interaction.MsgBox("Unable to determine domain name to which the computer belongs." + Environment.NewLine + Environment.NewLine + "The following error occurred while connecting to " + Microsoft.VisualBasic.Strings.Trim(strComputerName) + ":" + Environment.NewLine + strPassword, Microsoft.VisualBasic.MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap);
+						return;
+					}
+				}
+
+				// A qualified user name is passed to UpdateFolderList only when both the domain
+				// and the account were found. Otherwise an empty string is passed.
+				if (!ah.ISEmpty(domainName) & !ah.ISEmpty(userAccount))
+				{
+					userName = string.Empty;
+					userName = "D" + domainName + "\\" + userAccount;
+
+					// The path must exist as a folder or a file. The non-short-circuit & means
+					// both checks always run.
+					if (!System.IO.Directory.Exists(strPath) & !System.IO.File.Exists(strPath))
+					{
+						Microsoft.VisualBasic.Interaction.MsgBox("Unable to access \"" + strPath + "\"", Microsoft.VisualBasic.MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap);
+						return;
+					}
+					else
+					{
+						folderList = lvwFolders;
+						UpdateFolderList(ref folderList, ref strPath, ref JdJUEZ, userName, ref bAddedFromLocalComputer);
+						lvwFolders = folderList;
+					}
+				}
+				else
+				{
+					if (!System.IO.Directory.Exists(strPath) & !System.IO.File.Exists(strPath))
+					{
+						Microsoft.VisualBasic.Interaction.MsgBox("Unable to access \"" + strPath + "\"", Microsoft.VisualBasic.MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap);
+						return;
+					}
+					else
+					{
+						folderList = lvwFolders;
+						UpdateFolderList(ref folderList, ref strPath, ref JdJUEZ, "", ref bAddedFromLocalComputer);
+						lvwFolders = folderList;
+					}
+				}
+				// Repainting and clearing the box happen only after a successful add. Every early
+				// return skips them.
+				lvwFolders_Paint();
+				txtFolderPath.Text = null;
+
+				if (!Microsoft.VisualBasic.Information.IsNothing(RuntimeHelpers.GetObjectValue(response)))
+				{
+					response = null;
+				}
+			}
+			catch (Exception exc)
+			{
+				// Errors are logged and swallowed, so the user sees no message for an unexpected
+				// exception here.
+				Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(exc);
+				mGlob.WriteToLog(Microsoft.VisualBasic.Information.Err().Number, Microsoft.VisualBasic.Information.Err().Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "cmdAddFolder_Click");
+				Microsoft.VisualBasic.CompilerServices.ProjectData.ClearProjectError();
+			}
+       }
+
+
+		/// <summary>
+		/// Shows the wizard page chosen by ekc (1 to 6) and hides all others. Each branch must hide
+		/// every other panel, or two pages overlap.
+		/// </summary>
+		public void ToggleFrames()
+		{
+			short ReportItem = 0;
+
+
+			try
+			{
+				CollapseAllTreeNodes();
+				ReportItem = 255;
+
+				if (ReportItem > 200 & ReportItem < 300)
+				{
+					string strSearchName = hgk.Text.Trim();
+
+					// Both Finish checks depend on cmdCancel.Text, which is set to "&Finish" at
+					// the end of this method once ekc reaches ekb.
+					if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(cmdCancel.Text, "&Finish", false) == 0 & IsSearchLoaded)
+					{
+						cmdCancel.Enabled = false;
+						SaveSearch(false, ref strSearchName);
+						ekz.IsSearchReport = true;
+					}
+					else if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(cmdCancel.Text, "&Finish", false) == 0)
+					{
+						if (string.IsNullOrEmpty(strSearchName))
+						{
+							// An unnamed search gets a placeholder name before the advance search
+							// options are filled in.
+							strSearchName = "<New search(unsaved)>";
+							cmdCancel.Enabled = false;
+							string strReportId = REPORT_ID;
+							System.Windows.Forms.ListView folderList = lvwFolders;
+							System.Windows.Forms.TreeView permissionTree = hhq;
+							FillInAdvanceSearchOptions(ref strReportId, ref folderList, ref permissionTree, strSearchName);
+							// The tree comes back as a plain TreeView through the ref parameter
+							// and is cast back to the field's type.
+							hhq = (Treeviewandcheckbox)permissionTree;
+							lvwFolders = folderList;
+						}
+						else
+						{
+							cmdCancel.Enabled = false;
+							SaveSearch(false, ref strSearchName);
+						}
+					}
+				}
+
+				if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(eky.ReportKey, "", false) != 0)
+				{
+					// ReportKey is expected to look like "Report230", which gives 230. A
+					// non-numeric remainder makes ToShort throw, which the handler below logs.
+					ReportItem = Microsoft.VisualBasic.CompilerServices.Conversions.ToShort(Microsoft.VisualBasic.Strings.Replace(eky.ReportKey, "Report", "", 1, -1, Microsoft.VisualBasic.CompareMethod.Binary));
+				}
+
+				if (ekc == 1)
+				{
+					pnlFolders.Visible = true;
+					pnlFolders.BringToFront();
+					pnlAccountsSelection.Visible = false;
+					hkJDlZ.Visible = false;
+					hgv.Visible = false;
+					hgi.Visible = false;
+					NDFZTZ.Visible = false;
+					if (ReportItem > 200 & ReportItem < 300)
+					{
+						// Reduces to report numbers from 221 to 299.
+						if (ReportItem > 220 && ReportItem > 200 & ReportItem < 300 && ReportItem > 220)
+						{
+							if (lvwFolders.Items.Count == 0)
+							{
+								IsInputFromProgram = true;
+								IsInputFromProgram = false;
+							}
+							ProcessSpecicUserShareInput();
+						}
+					}
+
+
+				}
+				else if (ekc == 2)
+				{
+					pnlAccountsSelection.Visible = true;
+					pnlFolders.Visible = false;
+					hkJDlZ.Visible = false;
+					hgv.Visible = false;
+					hgi.Visible = false;
+					NDFZTZ.Visible = false;
+					pnlAccountsSelection.BringToFront();
+
+
+				}
+				else if (ekc == 3)
+				{
+					hkJDlZ.Visible = true;
+					pnlFolders.Visible = false;
+					pnlAccountsSelection.Visible = false;
+					hgv.Visible = false;
+					hgi.Visible = false;
+					NDFZTZ.Visible = false;
+					hkJDlZ.BringToFront();
+					hhq.ExpandAll();
+					// Selecting Nodes[0] requires the permission tree to have at least one node.
+					hhq.SelectedNode = hhq.Nodes[0];
+				}
+				else if (ekc == 4)
+				{
+					pnlFolders.Visible = false;
+					pnlAccountsSelection.Visible = false;
+					hkJDlZ.Visible = false;
+					hgi.Visible = false;
+					NDFZTZ.Visible = false;
+					hgv.Visible = true;
+					hgv.BringToFront();
+				}
+				else if (ekc == 5)
+				{
+					hgi.Visible = true;
+					pnlFolders.Visible = false;
+					pnlAccountsSelection.Visible = false;
+					hkJDlZ.Visible = false;
+					hgv.Visible = false;
+					NDFZTZ.Visible = false;
+					hgi.BringToFront();
+				}
+				else if (ekc == 6)
+				{
+					// Permissions are collected before LoadSummary runs so that the summary lists
+					// the current selection.
+					CollectSelectedPermissions();
+					LoadSummary();
+					NDFZTZ.Visible = true;
+					pnlFolders.Visible = false;
+					pnlAccountsSelection.Visible = false;
+					hkJDlZ.Visible = false;
+					hgv.Visible = false;
+					hgi.Visible = false;
+					NDFZTZ.BringToFront();
+				}
+
+				if (ekc == ekb)
+				{
+					cmdCancel.Text = "&Finish";
+				}
+			}
+			catch (Exception exc)
+			{
+				Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(exc);
+				mGlob.WriteToLog(Microsoft.VisualBasic.Information.Err().Number, Microsoft.VisualBasic.Information.Err().Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "ToggleFrames");
+				Microsoft.VisualBasic.CompilerServices.ProjectData.ClearProjectError();
+			}
+
+		}
+
+		/// <summary>
+		/// Rebuilds the rich-text summary in prQprZ from the wizard's current selections. prQprZ is
+		/// cleared first so repeated visits do not append.
+		/// </summary>
+		void LoadSummary()
+		{
+			int i = 0;
+			string Str_Value;
+			ListViewItem objitem;
+
+			try
+			{
+				i = 0;
+				prQprZ.Clear();
+				zrtMD.ah.MakeBold(Environment.NewLine, prQprZ);
+				zrtMD.ah.MakeBold("Shared folder(s)/file(s):" + Environment.NewLine, prQprZ);
+				// With more than one folder, entries are numbered "1. ", "2. ", and so on. A
+				// single folder is only indented by one space. This else branch reads Items[0], so
+				// it needs at least one folder; with none it throws and the handler logs it.
+				if (lvwFolders.Items.Count > 1)
+				{
+					// The field ekk is used as the loop counter, so its value changes as a side
+					// effect.
+					for (ekk = 0; ekk <= lvwFolders.Items.Count - 1; ekk++)
+					{
+						Str_Value = lvwFolders.Items[ekk].Text;
+						zrtMD.ah.MakeNormal(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(ekk + 1) + "." + Microsoft.VisualBasic.Strings.Space(1) + Str_Value + Environment.NewLine, prQprZ);
+
+					}
+				}
+				else
+				{
+					Str_Value = lvwFolders.Items[0].Text;
+					zrtMD.ah.MakeNormal(Microsoft.VisualBasic.Strings.Space(1) + Str_Value + Environment.NewLine, prQprZ);
+				}
+				zrtMD.ah.MakeBold(Environment.NewLine, prQprZ);
+				zrtMD.ah.MakeBold("Accounts:" + Environment.NewLine, prQprZ);
+				i = 1;
+				foreach (ListViewItem item in lvwSelectedAccounts.Items)
+				{
+					objitem = item;
+					ekl = objitem.Text.Trim();
+					zrtMD.ah.MakeNormal(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(i) + "." + Microsoft.VisualBasic.Strings.Space(1) + ekl + Environment.NewLine, prQprZ);
+					i++;
+				}
+				if (ApplyPermissionList.Count > 0)
+				{
+					zrtMD.ah.MakeBold(Environment.NewLine, prQprZ);
+					zrtMD.ah.MakeBold("Permissions:" + Environment.NewLine, prQprZ);
+					i = 1;
+					foreach (string item in ApplyPermissionList)
+					{
+						// Permissions follow the same rule as folders: numbered only when there is
+						// more than one.
+						if (ApplyPermissionList.Count > 1)
+						{
+							zrtMD.ah.MakeNormal(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(i) + "." + Microsoft.VisualBasic.Strings.Space(1) + item + Environment.NewLine, prQprZ);
+							i++;
+						}
+						else
+						{
+							zrtMD.ah.MakeNormal(Microsoft.VisualBasic.Strings.Space(1) + item + Environment.NewLine, prQprZ);
+						}
+					}
+				}
+
+				zrtMD.ah.MakeBold(Environment.NewLine, prQprZ);
+				zrtMD.ah.MakeBold("Access Control Type:" + Environment.NewLine, prQprZ);
+				// If neither option is checked, the header is written with no value under it.
+				if (hhe.Checked)
+				{
+					zrtMD.ah.MakeNormal("Allow" + Environment.NewLine, prQprZ);
+				}
+				else if (hhd.Checked)
+				{
+					zrtMD.ah.MakeNormal("Deny" + Environment.NewLine, prQprZ);
+				}
+				zrtMD.ah.MakeBold(Environment.NewLine, prQprZ);
+				zrtMD.ah.MakeBold("Apply to:" + Environment.NewLine, prQprZ);
+                zrtMD.ah.MakeNormal(Microsoft.VisualBasic.Strings.Space(1) + hgy.Text.ToString() + Environment.NewLine, prQprZ);
+                if (hgx.CheckState == CheckState.Checked)
+				{
+					zrtMD.ah.MakeNormal(Microsoft.VisualBasic.Strings.Space(1) + "(Apply these Permission to this objects and /or containers within this container only.)" + Environment.NewLine, prQprZ);
+				}
+				zrtMD.ah.MakeBold(Environment.NewLine, prQprZ);
+				zrtMD.ah.MakeBold("Assignment Rule:" + Environment.NewLine, prQprZ);
+
+				if (BIrWZZ.Checked)
+				{
+					zrtMD.ah.MakeNormal("1." + Microsoft.VisualBasic.Strings.Space(1) + "Remove all existing Accounts and Replace with the selected Accounts and Permissions." + Environment.NewLine, prQprZ);
+				}
+				else if (ZsnyvZ.Checked)
+				{
+					zrtMD.ah.MakeNormal("1." + Microsoft.VisualBasic.Strings.Space(1) + "Replace the Account's existing Permissions with the new permissions, If the selected Account already exist in the permissions list" + Environment.NewLine, prQprZ);
+				}
+				else if (UxodsZ.Checked)
+				{
+					zrtMD.ah.MakeNormal("1." + Microsoft.VisualBasic.Strings.Space(1) + "Add the new Permissions to the Account's existing permissions, If the selected Account already exist in the permissions list" + Environment.NewLine, prQprZ);
+				}
+
+				if (hgw.CheckState == CheckState.Checked)
+				{
+					zrtMD.ah.MakeNormal("2." + Microsoft.VisualBasic.Strings.Space(1) + "Replace all the child object existing permissions with the inheritable permissions from this object " + Environment.NewLine, prQprZ);
+				}
+				if (hhs.Checked)
+				{
+					zrtMD.ah.MakeNormal("2." + Microsoft.VisualBasic.Strings.Space(1) + "Also apply the above to subfolders and files that do not have inheritance set (non-inherited folders and files)" + Environment.NewLine, prQprZ);
+				}
+				if (hho.CheckState == CheckState.Checked)
+				{
+					zrtMD.ah.MakeBold(Environment.NewLine, prQprZ);
+					zrtMD.ah.MakeBold("Inheritance Rule:" + Environment.NewLine, prQprZ);
+					if (hhb.Checked)
+					{
+						zrtMD.ah.MakeNormal("Allow Inherited permissions from the current object's parent" + Environment.NewLine, prQprZ);
+					}
+					else if (EF2Sk.Checked)
+					{
+						zrtMD.ah.MakeNormal("Copy Inherited permissions from the current object's parent" + Environment.NewLine, prQprZ);
+					}
+					else if (vVh9m.Checked)
+					{
+						zrtMD.ah.MakeNormal("Remove Inherited permissions from the current object's parent" + Environment.NewLine, prQprZ);
+					}
+				}
+			}
+			catch (Exception exc)
+			{
+				Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(exc);
+				mGlob.WriteToLog(Microsoft.VisualBasic.Information.Err().Number, Microsoft.VisualBasic.Information.Err().Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "LoadSummary");
+				Microsoft.VisualBasic.CompilerServices.ProjectData.ClearProjectError();
+			}
+		}
+
+		/// <summary>
+		/// Returns true as soon as a host listed for this task and object type has no status row
+		/// for the report. Returns false if every host has one, if no host is listed, or if the
+		/// connection cannot be opened.
+		/// </summary>
+		private bool DoesHostHasAcceptableStatus(ref string TaskName, ref string ObjectType, ref string ReportPath)
+		{
+
+			bool functionReturnValue = false;
+
+			bool Exists = false;
+			object Cn = null;
+			object Rs = null;
+
+			bool bRet = false;
+			bool foundresult = false;
+			string ComputerName = string.Empty;
+			string strReportPath = string.Empty;
+			string strTablePrefix = string.Empty;
+			// The report name is the part of ObjectType after the first "-". For example,
+			// "Reports-Shares" gives "Shares". With no "-", InStr returns 0 and the whole string
+			// is kept.
+			strReportPath = Microsoft.VisualBasic.Strings.Mid(ObjectType, Microsoft.VisualBasic.Strings.InStr(ObjectType, "-", Microsoft.VisualBasic.CompareMethod.Binary) + 1);
+
+			// Backend 0 uses an ADODB connection. Backend 1 uses the SQL path, where table names
+			// carry a prefix.
+			if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 0)
+			{
+				Cn = RuntimeHelpers.GetObjectValue(Microsoft.VisualBasic.Interaction.CreateObject("ADODB.Connection", ""));
+				foundresult = ah.OpenConnection(ref Cn, zrtMD.TEFMsZ.GObj_DataHandler.DbName("Power Search"));
+			}
+			else if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 1)
+			{
+				foundresult = ah.OpenDBConnectionEx(ref Cn, zrtMD.TEFMsZ.GObj_DataHandler.SingleSQLDbName("Power Search"));
+				strTablePrefix = zrtMD.TEFMsZ.GObj_DataHandler.GetTableResName("Power Search");
+			}
+			if (foundresult)
+			{
+				if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 0)
+				{
+                    Rs = RuntimeHelpers.GetObjectValue(Microsoft.VisualBasic.Interaction.CreateObject("ADODB.Recordset", ""));
+					Exists = ah.OpenRecordSet(ref Rs, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " + ah.Quotes(TaskName) + " And [Enum Object Type] = " + ah.Quotes(ObjectType), RuntimeHelpers.GetObjectValue(Cn), ah.an.adOpenForwardOnly, ah.ao.adLockReadOnly);
+				}
+				else if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 1)
+				{
+					Exists = mGlob.OpenRecordsetEx(ref Cn, ref Rs, "Select * from [" + strTablePrefix + "tblHostsListForObjectEnum] where [TaskName] = " + ah.Quotes(TaskName) + " And [Enum Object Type] = " + ah.Quotes(ObjectType));
+
+				}
+				if (Exists)
+				{
+					while (Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.CompilerServices.Operators.NotObject(Microsoft.VisualBasic.CompilerServices.NewLateBinding.LateGet(Rs, null, "EOF", new object[] { }, null, null, null))))
+					{
+						ComputerName = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.CompilerServices.NewLateBinding.LateGet(Microsoft.VisualBasic.CompilerServices.NewLateBinding.LateIndexGet(Rs, new object[] { "Host Name" }, null), null, "Value", new object[] { }, null, null, null));
+						// Host names may be stored as "DOM\PC". Only the text after the first
+						// backslash is kept, which gives "PC".
+						if (Microsoft.VisualBasic.Strings.InStr(ComputerName, @"\", Microsoft.VisualBasic.CompareMethod.Binary) != 0)
+						{
+							ComputerName = Microsoft.VisualBasic.Strings.Mid(ComputerName, Microsoft.VisualBasic.Strings.InStr(ComputerName, @"\", Microsoft.VisualBasic.CompareMethod.Binary) + 1);
+						}
+						// Status rows store the source as a UNC host, such as "\\PC", so the
+						// prefix is added before matching.
+						string sSQL = "Select * from [" + strTablePrefix + "tblStatus] where [Src] = " + ah.Quotes(@"\\" + ComputerName) + "  And [ReportName] = " + ah.Quotes(strReportPath);
+						if (!ah.HasData(ref sSQL, ref ReportPath))
+						{
+							bRet = true;
+							// Breaking out still falls through to the recordset and connection
+							// close calls below.
+							break;
+						}
+						Microsoft.VisualBasic.CompilerServices.NewLateBinding.LateCall(Rs, null, "MoveNext", new object[] { }, null, null, null, true);
+					}
+
+					if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 0)
+					{
+						bool closeObject = true;
+						ah.CloseRecordset(ref Rs, ref closeObject);
+					}
+					else
+					{
+						ah.CloseRecordsetEx(ref Rs);
+					}
+				}
+
+				if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 0)
+				{
+					ah.CloseConnection(ref Cn);
+				}
+				else
+				{
+					ah.CloseDBConnectionEx(ref Cn);
+				}
+			}
+
+			functionReturnValue = bRet;
+			return functionReturnValue;
+
+		}
+
+		/// <summary>
+		/// Each entry is either "host" or "account\host". Domain credentials are gathered for every
+		/// host before folder collection starts.
+		/// </summary>
+		private void EnumerateFoldersFromMultipleNodes(System.Collections.Generic.List<string> FoldersCollection)
+		{
+			NTFSAuditorManager.Enumerator objEnumerator;
+			System.Collections.Generic.List<DomainUserNameandPasswordInfo> DomainInfoList;
+			string[] userList = null;
+
+			DomainInfoList = new System.Collections.Generic.List<DomainUserNameandPasswordInfo>();
+			// The shared data handler's resource and tab are set before it is handed to the
+			// enumerator.
+			zrtMD.TEFMsZ.GObj_DataHandler.GStr_Resource = "Reports";
+			zrtMD.TEFMsZ.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares";
+			objEnumerator = new NTFSAuditorManager.Enumerator();
+			{
+				var withBlock = objEnumerator;
+				withBlock.GObj_DataHandler = zrtMD.TEFMsZ.GObj_DataHandler;
+				if (FoldersCollection != null)
+				{
+					if (FoldersCollection.Count > 0)
+					{
+						userList = new string[FoldersCollection.Count - 1 + 1];
+					}
+					for (int index = 0; index <= FoldersCollection.Count - 1; index++)
+					{
+						DomainUserNameandPasswordInfo udtDomainInfo;
+						string Host = string.Empty;
+
+						Host = FoldersCollection[index].ToString();
+						string computerName;
+						computerName = Host;
+						if (Microsoft.VisualBasic.Strings.InStr(Host, @"\", Microsoft.VisualBasic.CompareMethod.Binary) != 0)
+						{
+							// Splits at the first backslash. For example, "ACCT\PC1" gives Host
+							// "PC1" and userAccount "ACCT". With no backslash, userAccount stays
+							// empty.
+							Host = Microsoft.VisualBasic.Strings.Mid(Host, Microsoft.VisualBasic.Strings.InStr(Host, @"\", Microsoft.VisualBasic.CompareMethod.Binary) + 1);
+
+						}
+						userList[index] = Host;
+
+						string userAccount = string.Empty;
+						if (Microsoft.VisualBasic.Strings.InStr(computerName, @"\", Microsoft.VisualBasic.CompareMethod.Binary) != 0)
+						{
+							userAccount = Microsoft.VisualBasic.Strings.Mid(computerName, 1, Microsoft.VisualBasic.Strings.InStr(computerName, @"\", Microsoft.VisualBasic.CompareMethod.Binary) - 1);
+						}
+
+						udtDomainInfo = new DomainUserNameandPasswordInfo();
+						// Returns the credential entry for this host. DomainInfoList keeps the
+						// same order as FoldersCollection.
+						udtDomainInfo = ah.GetComputerDomainNameUserNamePasswordList(Host, Handle.ToInt32(), userAccount);
+						DomainInfoList.Add(udtDomainInfo);
+					}
+					// The enumerator's tables are checked for the active backend only after all
+					// credentials are collected and before CollectFolderWithDictionary runs.
+					if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 0)
+					{
+						zrtMD.TEFMsZ.GObj_DataHandler.CheckDb("Enumerator");
+					}
+					else if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 1)
+					{
+						zrtMD.TEFMsZ.GObj_DataHandler.CheckSQLDBTables("Enumerator");
+					}
+					// This still runs when FoldersCollection is empty, with an empty
+					// DomainInfoList. Only a null collection skips it.
+					withBlock.CollectFolderWithDictionary(ref DomainInfoList, false);
+				}
+			}
+			objEnumerator = null;
+			userList = null;
+		}
+	}
+}

@@ -1,0 +1,91 @@
+Namespace NTFSSECURITYMANAGEMENTSUITE
+Partial Class frmReplacePermissionsWizard
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents SelectAllButton As System.Windows.Forms.Button
+    Friend Shadows WithEvents CancelButton As System.Windows.Forms.Button
+    Friend WithEvents NextButton As System.Windows.Forms.Button
+    Friend WithEvents HelpToolTip As System.Windows.Forms.ToolTip
+    Friend WithEvents ButtonLayoutPanel As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents BannerPictureBox As System.Windows.Forms.PictureBox
+    Public WithEvents lblBanner As System.Windows.Forms.Label
+    Friend WithEvents StatusLabel As System.Windows.Forms.Label
+    Friend WithEvents MainLayoutPanel As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents OptionsPanel As System.Windows.Forms.Panel
+    Friend WithEvents IncludeSubfoldersCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents ApplyToAllCheckBox As System.Windows.Forms.CheckBox
+    Public WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents SourceComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents BrowseButton As System.Windows.Forms.Button
+    Friend WithEvents AddServerButton As System.Windows.Forms.Button
+    Public WithEvents cmdImportFolderUNCPathFromFile As System.Windows.Forms.Button
+    Public WithEvents txtFolderPath As System.Windows.Forms.TextBox
+    Public WithEvents cmdAddFolder As System.Windows.Forms.Button
+    Public WithEvents lvwFolders As System.Windows.Forms.ListView
+    Public WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents FolderPanel As System.Windows.Forms.Panel
+    Friend WithEvents AccountTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents FolderLabel As System.Windows.Forms.Label
+    Friend WithEvents ClearFolderButton As System.Windows.Forms.Button
+    Friend WithEvents AccountLabel As System.Windows.Forms.Label
+    Friend WithEvents RemoveAccountButton As System.Windows.Forms.Button
+    Friend WithEvents AccountsPanel As System.Windows.Forms.Panel
+    Friend WithEvents PermissionsGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents PermissionTree As Treeviewandcheckbox
+    Friend WithEvents OptionsGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents AllowRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents DenyRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents InheritCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents PrincipalComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents PrincipalLabel As System.Windows.Forms.Label
+    Friend WithEvents TargetPanel As System.Windows.Forms.Panel
+    Friend WithEvents TargetLabel As System.Windows.Forms.Label
+    Friend WithEvents SourceLabel As System.Windows.Forms.Label
+    Friend WithEvents SourceTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents TargetTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents ListPanel As System.Windows.Forms.Panel
+    Friend WithEvents DescriptionTextBox As System.Windows.Forms.RichTextBox
+    Friend WithEvents DescriptionLabel As System.Windows.Forms.Label
+    Friend WithEvents SummaryPanel As System.Windows.Forms.Panel
+    Friend WithEvents SummaryLabel As System.Windows.Forms.Label
+    Friend WithEvents ProgressLabel As System.Windows.Forms.Label
+    Friend WithEvents ResultLabel As System.Windows.Forms.Label
+    Friend WithEvents ExecuteButton As System.Windows.Forms.Button
+    Friend WithEvents StopButton As System.Windows.Forms.Button
+    Friend WithEvents ModeComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents CloseButton As System.Windows.Forms.Button
+    Friend WithEvents RunButton As System.Windows.Forms.Button
+    Friend WithEvents FilterTextBox As System.Windows.Forms.TextBox
+    Public WithEvents lvwmultipleSelectedAccounts As System.Windows.Forms.ListView
+    Public WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents AccountListView As System.Windows.Forms.ListView
+    Friend WithEvents SaveButton As System.Windows.Forms.Button
+    Friend WithEvents LoadButton As System.Windows.Forms.Button
+    Friend WithEvents StatusToolTip As System.Windows.Forms.ToolTip
+    Friend WithEvents ResetButton As System.Windows.Forms.Button
+    Friend WithEvents PreviewButton As System.Windows.Forms.Button
+    Friend WithEvents ValidateButton As System.Windows.Forms.Button
+    Friend WithEvents OptionsButton As System.Windows.Forms.Button
+    Friend WithEvents AdvancedButton As System.Windows.Forms.Button
+    Friend Shadows WithEvents HelpButton As System.Windows.Forms.Button
+    Friend WithEvents UndoButton As System.Windows.Forms.Button
+    Friend WithEvents ConfirmButton As System.Windows.Forms.Button
+    Friend WithEvents FolderTreeView As System.Windows.Forms.TreeView
+    Friend WithEvents ReplaceAllRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents ReplaceSelectedRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents ApplyPermissionsButton As System.Windows.Forms.Button
+    Friend WithEvents ExitWizardButton As System.Windows.Forms.Button
+    Public WithEvents lblreplace As System.Windows.Forms.Label
+    Public WithEvents lblreplacewith As System.Windows.Forms.Label
+    Friend WithEvents RecurseCheckBox As System.Windows.Forms.CheckBox
+    Public WithEvents Frame11 As System.Windows.Forms.GroupBox
+    Friend WithEvents ReplaceHintLabel As System.Windows.Forms.Label
+    Friend WithEvents CountLabel As System.Windows.Forms.Label
+    Friend WithEvents RefreshButton As System.Windows.Forms.Button
+    Friend WithEvents SearchTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents WarningLabel As System.Windows.Forms.Label
+    Friend WithEvents PermissionsGrid As System.Windows.Forms.DataGridView
+    Friend WithEvents HintLabel As System.Windows.Forms.Label
+    Friend WithEvents StepLabel As System.Windows.Forms.Label
+End Class
+End Namespace

@@ -1,0 +1,89 @@
+Namespace NtfsSecurityReports
+Partial Class RevokePermissionWizard
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents LogoPictureBox As System.Windows.Forms.PictureBox
+    Friend WithEvents TitleLabel As System.Windows.Forms.Label
+    Public WithEvents cmdClose As System.Windows.Forms.Button
+    Public WithEvents cmdOK As System.Windows.Forms.Button
+    Public WithEvents cmdCancel As System.Windows.Forms.Button
+    Friend WithEvents ButtonLayoutPanel As System.Windows.Forms.TableLayoutPanel
+    Public WithEvents pnlFolders As System.Windows.Forms.Panel
+    Public WithEvents cmdImportFolderUNCPathFromFile As System.Windows.Forms.Button
+    Public WithEvents txtFolderPath As System.Windows.Forms.TextBox
+    Public WithEvents cmdAddFolder As System.Windows.Forms.Button
+    Public WithEvents lvwFolders As System.Windows.Forms.ListView
+    Public WithEvents Label1 As System.Windows.Forms.Label
+    Public WithEvents lblBanner As System.Windows.Forms.Label
+    Friend WithEvents cmdRemoveAllFolder As System.Windows.Forms.Button
+    Friend WithEvents PathToolTip As System.Windows.Forms.ToolTip
+    Friend WithEvents ScheduleToolTip As System.Windows.Forms.ToolTip
+    Friend WithEvents MainLayoutPanel As System.Windows.Forms.TableLayoutPanel
+    Public WithEvents pnlSelectAccount As System.Windows.Forms.Panel
+    Friend WithEvents FolderLevelComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents RemoveAccountButton As System.Windows.Forms.Button
+    Friend WithEvents ClearAccountsButton As System.Windows.Forms.Button
+    Friend WithEvents BrowseFolderButton As System.Windows.Forms.Button
+    Friend WithEvents AccountInputTextBox As System.Windows.Forms.TextBox
+    Public WithEvents lvwSelectedAccounts As System.Windows.Forms.ListView
+    Public WithEvents ListView3 As System.Windows.Forms.ListView
+    Public WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents ChooseFolderButton As System.Windows.Forms.Button
+    Friend WithEvents ShowPermissionsButton As System.Windows.Forms.Button
+    Friend WithEvents RefreshButton As System.Windows.Forms.Button
+    Friend Shadows WithEvents HelpButton As System.Windows.Forms.Button
+    Friend WithEvents PreviewButton As System.Windows.Forms.Button
+    Friend WithEvents ValidateButton As System.Windows.Forms.Button
+    Friend WithEvents ScheduleLabel As System.Windows.Forms.Label
+    Friend WithEvents ScheduleTimeLabel As System.Windows.Forms.Label
+    Friend WithEvents StatusLabel As System.Windows.Forms.Label
+    Friend WithEvents HintToolTip As System.Windows.Forms.ToolTip
+    Friend WithEvents OptionsPanel As System.Windows.Forms.Panel
+    Friend WithEvents FolderModeRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents AccountModeRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents FolderDetailsPanel As System.Windows.Forms.Panel
+    Friend WithEvents NoteLabel As System.Windows.Forms.Label
+    Friend WithEvents NotesRichTextBox As System.Windows.Forms.RichTextBox
+    Friend WithEvents TestButton As System.Windows.Forms.Button
+    Friend WithEvents FolderTreeView As System.Windows.Forms.TreeView
+    Friend WithEvents SchedulePeriodGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents IncludeSubfoldersCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents AccountListPanel As System.Windows.Forms.Panel
+    Friend WithEvents InheritPermissionsCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents WeeklyRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents MonthlyRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents DailyOptionsPanel As System.Windows.Forms.Panel
+    Friend WithEvents WeeklyOptionsPanel As System.Windows.Forms.Panel
+    Friend WithEvents DailyRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents OnceRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents ScheduleGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents SelectFolderButton As System.Windows.Forms.Button
+    Public WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents ScheduleComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents SaveScheduleButton As System.Windows.Forms.Button
+    Friend WithEvents DeleteScheduleButton As System.Windows.Forms.Button
+    Friend WithEvents AddAccountButton As System.Windows.Forms.Button
+    Friend WithEvents CheckableFolderTree As NTFSSECURITYMANAGEMENTSUITE.Treeviewandcheckbox
+    Friend WithEvents AllowInheritCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents SelectAllButton As System.Windows.Forms.Button
+    Friend WithEvents ClearSelectionButton As System.Windows.Forms.Button
+    Friend WithEvents ReadOnlyCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents AuditCheckBox As System.Windows.Forms.CheckBox
+    Public WithEvents cmdEditFolderLevels As System.Windows.Forms.Button
+    Friend WithEvents ExportButton As System.Windows.Forms.Button
+    Friend WithEvents ImportButton As System.Windows.Forms.Button
+    Friend WithEvents ScheduleRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents SummaryPanel As System.Windows.Forms.Panel
+    Friend WithEvents RunNowButton As System.Windows.Forms.Button
+    Friend WithEvents ResetButton As System.Windows.Forms.Button
+    Friend WithEvents ReportGroupBox As System.Windows.Forms.GroupBox
+    Public WithEvents FrmScheduleInfo3 As System.Windows.Forms.GroupBox
+    Public WithEvents DtpOnce As System.Windows.Forms.DateTimePicker
+    Public WithEvents Label15 As System.Windows.Forms.Label
+    Public WithEvents FrmScheduleInfo0 As System.Windows.Forms.GroupBox
+    Public WithEvents UDDay As System.Windows.Forms.NumericUpDown
+    Public WithEvents lblEvery As System.Windows.Forms.Label
+    Public WithEvents lblDays As System.Windows.Forms.Label
+
+End Class
+End Namespace

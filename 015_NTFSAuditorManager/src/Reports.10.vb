@@ -1,0 +1,486 @@
+#Region " Imports "
+
+Imports Microsoft.VisualBasic.Compatibility.VB6
+Imports NTFSSecurityManagementSuiteCommon
+
+#End Region
+
+Partial Public Class Reports
+
+#Region " ZapSelectedFolders "
+
+    ''' <summary>
+    ''' Removes the stored results of one report type, named by r222, for every folder in
+    ''' strSelectedFolders. It also removes that report's rows in tblStatus, so the folders can be
+    ''' audited again from a clean state. ADConnectionManager.BackEndDatabase decides whether the
+    ''' Access file at strFilePath or SQL Server is used; any other value does nothing at all.
+    ''' strSelectedFolders must be an array indexed from 0, and an empty array (UBound of -1) runs
+    ''' no deletes.
+    ''' </summary>
+    Private Sub ZapSelectedFolders(ByRef r222 As String, ByRef strSelectedFolders As Object, ByRef strFilePath As String)
+
+        ' i is a Short, so the loop can cover at most 32,768 entries (indices 0 to 32,767). A
+        ' larger upper bound overflows when the loop starts, and the Catch ends the method before
+        ' the first delete of that branch.
+        Dim i As Short
+        Dim strTemp As String
+        ' con and id are Object, so their members bind at run time. This only compiles with Option
+        ' Strict Off.
+        Dim con As Object = Nothing
+        Dim lngCount As Short = 0
+        Dim id As Object = Nothing
+        Dim strFoldersNOTToBeZapped As String = String.Empty
+
+        Try
+
+            If ADConnectionManager.BackEndDatabase = ADConnectionManager.eBackEndDatabase.MS_Access Then
+
+                ' ADO is created late-bound here. If the ADODB.Connection class is not registered,
+                ' CreateObject throws and the Catch handles it.
+                con = CreateObject("ADODB.Connection")
+                ' The Jet 4.0 OLE DB provider exists only for 32-bit processes, so this branch
+                ' cannot open the file from a 64-bit process.
+                con.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strFilePath)
+
+                ' State holds an ADO ObjectStateEnum value. 0 (closed) reads as False and skips
+                ' the loop, while an open state reads as True. con is never handed to
+                ' gUtility.Zap, which receives only strFilePath, so opening it here only confirms
+                ' that the file can be reached.
+                If con.State Then
+
+                    For i = 0 To UBound(strSelectedFolders)
+
+                        ' Blank or whitespace-only entries are skipped on purpose. The pattern
+                        ' would otherwise be just "%", which LIKE matches against every path, so
+                        ' every row of the report's tables would be deleted.
+                        If Trim(strSelectedFolders(i)) <> "" Then
+
+                            ' The trailing % makes this a prefix match, so the folder and
+                            ' everything beneath it are removed. For "D:\Share" the pattern
+                            ' "D:\Share%" matches "D:\Share" and "D:\Share\Sub\a.txt". It also
+                            ' matches a sibling such as "D:\Share2". An underscore in a folder
+                            ' name acts as a single-character LIKE wildcard as well.
+                            strTemp = strSelectedFolders(i) & "%"
+
+                            ' Only the report names listed here do anything in this branch. An
+                            ' r222 that matches none of them leaves every table untouched.
+                            If r222 = "Report222" Then
+
+                                ' Result rows are matched on [Folder Path] and security rows on
+                                ' [SecFolderPath]. Both use the same prefix pattern, so a folder's
+                                ' results and its security entries are removed together.
+                                gUtility.Zap("[tblUserGroups-Folders]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblUserGroups-FolderSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                ' The status delete also requires ReportName = r222. Status rows
+                                ' that other reports keep for the same folders are left in place.
+                                ' Every branch follows the same order: the result table, then its
+                                ' security table, then tblStatus.
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report211" Then
+
+                                gUtility.Zap("[tblFolders-UserGroups]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblFolders-UserGroups-FolderSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report210" Then
+
+                                ' File-level reports filter on [Folder/File Path] and
+                                ' [SecFolder/FilePath]. tblStatus is still filtered on [Folder
+                                ' Path].
+                                gUtility.Zap("[tblFiles-UserGroups]", strFilePath, "[Folder/File Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblFiles-UserGroups-FileSecurity]", strFilePath, "[SecFolder/FilePath] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report223" Then
+
+                                gUtility.Zap("[tblUserGroups-Files]", strFilePath, "[Folder/File Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblUserGroups-FileSecurity]", strFilePath, "[SecFolder/FilePath] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report212" Then
+
+                                ' Report212 clears the same two tables as Report210. The two
+                                ' differ only in which ReportName the tblStatus delete removes, so
+                                ' running either one also deletes the other's result rows under
+                                ' these folders.
+                                gUtility.Zap("[tblFiles-UserGroups]", strFilePath, "[Folder/File Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblFiles-UserGroups-FileSecurity]", strFilePath, "[SecFolder/FilePath] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report213" Then
+
+                                gUtility.Zap("[tblFolders-Users-FolderPermissions]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblFolders-User-FolderPermissionsSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report214" Then
+
+                                gUtility.Zap("[tblFolders-Users-EffectivePermissions]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblFolders-User-EffectivePermissionsSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report224" Then
+
+                                gUtility.Zap("[tblFolders-Specific-EffectivePermissions]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblFolders-Specific-EffectivePermissionsSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report215" Then
+
+                                gUtility.Zap("[tblFiles-Users-EffectivePermissions]", strFilePath, "[Folder/File Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblFiles-User-EffectivePermissionsSecurity]", strFilePath, "[SecFolder/FilePath] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report225" Then
+
+                                gUtility.Zap("[tblFiles-Specific-EffectivePermissions]", strFilePath, "[Folder/File Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblFiles-Specific-EffectivePermissionsSecurity]", strFilePath, "[SecFolder/FilePath] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report226" Then
+
+                                gUtility.Zap("[tblFolders-Users-DACFolderPermissions]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblFolders-User-DACFolderPermissionsSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report216" Then
+
+                                ' Report216 and Report226 share these tables. Clearing one also
+                                ' removes the other's results under the same folders; only their
+                                ' tblStatus rows stay apart, by ReportName.
+                                gUtility.Zap("[tblFolders-Users-DACFolderPermissions]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblFolders-User-DACFolderPermissionsSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report218" Then
+                                gUtility.Zap("tblFolders-AppliedPolicy", strFilePath, "1=2")
+
+                            ElseIf r222 = "Report219" Then
+
+                                ' Report219 keeps its results in three tables, so three deletes
+                                ' come before the status delete here.
+                                gUtility.Zap("[tblFolders-SOXPermissions]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblFolders-SOXUserGroups]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblFolders-SOXUserGroups-FolderSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report257" Then
+                                gUtility.Zap("[tblCompare-Folder]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblCompare-FolderSecurity]", strFilePath, "")
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & "And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report258" Then
+                                gUtility.Zap("[tblCompareExportFile-Folder]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblCompareExportFile-FolderSecurity]", strFilePath, "")
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & "And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report231" Then
+                                gUtility.Zap("[tblExplicit-Folder]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblExplicit-FolderSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report232" Then
+                                gUtility.Zap("[tblBrokenInheritance-Folder]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblBrokenInheritance-FolderSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report233" Then
+                                gUtility.Zap("[tblOrphaned-Folder]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblOrphaned-FolderSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report234" Then
+                                gUtility.Zap("[tblDisabledAccount-Folder]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblDisabledAccount-FolderSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report235" Then
+                                gUtility.Zap("[tblDestructiveAccess-Folder]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblDestructiveAccess-FolderSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report236" Then
+                                gUtility.Zap("[tblDenyAccess-Folder]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblDenyAccess-FolderSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report237" Then
+                                gUtility.Zap("[tblIndirectInherited-Folder]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblIndirectInherited-FolderSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report238" Then
+                                gUtility.Zap("[tblEffectivePermissions-Folder]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblEffectivePermissions-FolderSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report239" Then
+                                gUtility.Zap("[tblHiddenGroup-Folder]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblHiddenGroup-FolderSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report240" Then
+                                gUtility.Zap("[tblParentFolder-FoldersFiles]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("[tblParentFolder-FoldersFilesSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                            End If
+
+                        ElseIf IsSearchReport Then
+
+                            If Not IsAuditReport Then
+
+                                gUtility.Zap("[tblFolders-PowerSearch-Property]", strFilePath, "[TaskName]=" & gUtility.Quotes(ReportName))
+                                gUtility.Zap("[tblFolders-PowerSearch-Security]", strFilePath, "[TaskName]=" & gUtility.Quotes(ReportName))
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            Else
+
+                                gUtility.Zap("[tblFolders-AuditPowerSearch-Property]", strFilePath, "[TaskName]=" & gUtility.Quotes(ReportName))
+                                gUtility.Zap("[tblFolders-AuditPowerSearch-Security]", strFilePath, "[TaskName]=" & gUtility.Quotes(ReportName))
+                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            End If
+
+                        End If
+
+                    Next
+
+                End If
+
+            ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.eBackEndDatabase.MS_Sql Then
+
+                ' Every delete below, for every folder, goes through the connection id opened
+                ' here. It stays open until the whole loop has finished.
+                If mGlob.OpenDBConnectionEx(id, strFilePath) Then
+
+                    For i = 0 To UBound(strSelectedFolders)
+
+                        ' Blank entries are skipped for the same reason as in the Access branch. A
+                        ' bare "%" would match every row.
+                        If Trim(strSelectedFolders(i)) <> "" Then
+
+                            strTemp = strSelectedFolders(i) & "%"
+
+                            If r222 = "Report222" Then
+
+                                ' The whole table name sits inside one pair of brackets. The
+                                ' tables-name prefix, Gstr_TableTaskName and Gstr_TableTimeStamp
+                                ' are joined straight onto the base name with no separator. With a
+                                ' prefix of "A_", a task part of "B_" and a stamp of "C_", this
+                                ' gives [A_B_C_tblUserGroups-Folders]. The brackets are needed
+                                ' because the base names contain hyphens.
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblUserGroups-Folders]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblUserGroups-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                ' tblStatus carries the same prefix, task part and stamp as the
+                                ' result tables, so each such set has its own status table.
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report211" Then
+
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-UserGroups]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-UserGroups-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report223" Then
+
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblUserGroups-Files]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblUserGroups-FileSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report212" Then
+
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-UserGroups]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report210" Then
+
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-UserGroups]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report219" Then
+
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-SOXPermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-SOXUserGroups]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-SOXUserGroups-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report213" Then
+
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-User-FolderPermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report214" Then
+
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-User-EffectivePermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report224" Then
+
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report215" Then
+
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report225" Then
+
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report226" Then
+
+                                ' From here on, several branches build the name without
+                                ' Gstr_TableTaskName. The built name must match the table as it
+                                ' exists, so the two forms cannot be swapped between branches.
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-Users-DACFolderPermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-User-DACFolderPermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report216" Then
+
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-Users-DACFolderPermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-User-DACFolderPermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report218" Then
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-AppliedPolicy]", ADConnectionManager.GetSQLDBName(), "")
+
+                            ElseIf r222 = "Report257" Then
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblCompare-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like" & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblCompare-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "")
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report258" Then
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblCompareExportFile-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like" & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblCompareExportFile-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "")
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report231" Then
+
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblExplicit-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblExplicit-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report232" Then
+
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblBrokenInheritance-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblBrokenInheritance-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report233" Then
+
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblOrphaned-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblOrphaned-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report234" Then
+
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblDisabledAccount-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblDisabledAccount-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report235" Then
+
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblDestructiveAccess-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblDestructiveAccess-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report236" Then
+
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblDenyAccess-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblDenyAccess-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report237" Then
+
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblIndirectInherited-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblIndirectInherited-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report238" Then
+
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblEffectivePermissions-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblEffectivePermissions-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report239" Then
+
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblHiddenGroup-Folder]", ADConnectionManager.GetSQLTablesName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblHiddenGroup-FolderSecurity]", ADConnectionManager.GetSQLTablesName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf r222 = "Report240" Then
+
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblParentFolder-FoldersFiles]", ADConnectionManager.GetSQLTablesName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblParentFolder-FoldersFilesSecurity]", ADConnectionManager.GetSQLTablesName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+
+                            ElseIf IsSearchReport Then
+                                ' This is reached only when r222 matches none of the names above.
+                                ' IsAuditReport chooses between the plain and the audit search
+                                ' tables, and both pairs use the same filter.
+                                If Not IsAuditReport Then
+                                    ' Search results are cleared by [TaskName] = ReportName, not
+                                    ' by folder. The whole task's rows therefore go on the first
+                                    ' selected folder, and the same task-wide delete repeats for
+                                    ' every later folder. The task filter uses the ReportName
+                                    ' member, while the tblStatus delete still matches r222 and
+                                    ' the folder pattern.
+                                    gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-PowerSearch-Property]", ADConnectionManager.GetSQLDBName(), "[TaskName]=" & gUtility.Quotes(ReportName))
+                                    gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-PowerSearch-Security]", ADConnectionManager.GetSQLDBName(), "[TaskName]=" & gUtility.Quotes(ReportName))
+                                    gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                Else
+                                    gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Property]", ADConnectionManager.GetSQLDBName(), "[TaskName]=" & gUtility.Quotes(ReportName))
+                                    gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security]", ADConnectionManager.GetSQLDBName(), "[TaskName]=" & gUtility.Quotes(ReportName))
+                                    gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                End If
+                            End If
+
+                        End If
+
+                    Next
+                End If
+                ' This close sits outside the If, so it runs even when OpenDBConnectionEx returned
+                ' False.
+                mGlob.CloseDBConnectionEx(id)
+            End If
+
+        Catch ex As Exception
+
+            ' The exception is swallowed, and the caller gets no sign of failure. No transaction
+            ' wraps the deletes, so a failure partway leaves the folders handled before it cleared
+            ' and the rest untouched.
+            If ADConnectionManager.BackEndDatabase = ADConnectionManager.eBackEndDatabase.MS_Access Then
+                If Not (con Is Nothing) Then
+                    ' Only an open connection is closed. A State of 0 means it never opened or is
+                    ' already closed.
+                    If con.State Then
+                        con.Close()
+                    End If
+                End If
+
+                con = Nothing
+
+            ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.eBackEndDatabase.MS_Sql Then
+                ' This releases the SQL connection when a delete throws before the normal close is
+                ' reached.
+                mGlob.CloseDBConnectionEx(id)
+            End If
+
+        End Try
+
+    End Sub
+
+#End Region
+
+End Class

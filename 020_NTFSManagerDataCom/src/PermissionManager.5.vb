@@ -1,0 +1,423 @@
+Imports System.IO
+Imports System.Security.AccessControl
+Imports System.Security.Principal
+
+Partial Public Class PermissionManager
+
+    ''' <summary>
+    ''' Applies the selected-account removal to a folder and every folder below it. Subfolders are
+    ''' handled first, deepest first, and the given folder last.
+    ''' </summary>
+    Private Sub RemoveselectedDirAccountwithoutpermissionSelectionwithApplySubDir(ByVal strDirPath As String)
+        Dim rootDir As DirectoryInfo = Nothing
+        Dim subDirName As String = String.Empty
+        Try
+            rootDir = New DirectoryInfo(strDirPath)
+
+            SetStausTextnew(lo, strDirPath, "Removing the selected accounts...", "")
+            If rootDir.GetDirectories.Count <> 0 Then
+                For Each dir As DirectoryInfo In rootDir.GetDirectories
+                    subDirName = dir.FullName
+
+                    SetStausTextnew(lo, subDirName, "Removing the selected accounts...", "")
+                    TraverseRemoveselectedDirAccountwithoutpermissionSelection(subDirName)
+                Next
+                SetStausTextnew(lo, strDirPath, "Removing the selected accounts...", "")
+                ' The string names the per-folder method in this class.
+                qf("RemoveselectedDirAccountwithoutpermissionSelection", strDirPath)
+            Else
+                qf("RemoveselectedDirAccountwithoutpermissionSelection", strDirPath)
+            End If
+        Catch ex As Exception
+            IsErrorFreeStatus = False
+            ' The same message text is kept only once in the list, but every occurrence is still
+            ' logged.
+            If ErrorDescription.Contains(Err.Description) = False Then ErrorDescription.Add(Err.Description)
+            NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveselectedDirAccountwithoutpermissionSelectionwithApplySubDir")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Recursive step of the folder walk: children first, then this folder. An error is recorded
+    ''' and the walk moves on to the next sibling. If listing this folder's subfolders fails, the
+    ''' folder's own entries are left unchanged, because qf sits inside the same Try.
+    ''' </summary>
+    Private Sub TraverseRemoveselectedDirAccountwithoutpermissionSelection(ByVal subDirName As String)
+        Dim rootDir As DirectoryInfo = Nothing
+        rootDir = New DirectoryInfo(subDirName)
+        Try
+            SetStausTextnew(lo, subDirName, "Removing the selected accounts...", "")
+            If rootDir.GetDirectories.Count <> 0 Then
+                For Each dir As DirectoryInfo In rootDir.GetDirectories
+                    SetStausTextnew(lo, dir.FullName, "Removing the selected accounts...", "")
+                    TraverseRemoveselectedDirAccountwithoutpermissionSelection(dir.FullName)
+                Next
+                SetStausTextnew(lo, subDirName, "Removing the selected accounts...", "")
+
+                qf("RemoveselectedDirAccountwithoutpermissionSelection", subDirName)
+            Else
+                qf("RemoveselectedDirAccountwithoutpermissionSelection", subDirName)
+            End If
+        Catch ex As Exception
+            IsErrorFreeStatus = False
+            If ErrorDescription.Contains(Err.Description) = False Then ErrorDescription.Add(Err.Description)
+            NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "TraverseRemoveselectedDirAccountwithoutpermissionSelection")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Removes the explicit entries of every selected account from one file. An account whose SID
+    ''' comes back empty is skipped.
+    ''' </summary>
+    Private Sub RemoveselectedfileAccountwithoutpermissionSelection(ByVal filePath As String)
+        Dim ffileInfo As FileInfo
+        Dim AccountorGroupName As String
+        Try
+            ffileInfo = New FileInfo(filePath)
+            ' Only the DACL section is read.
+            IGQCrZ = File.GetAccessControl(filePath, AccessControlSections.Access)
+
+            js = False
+            If IGQCrZ.AreAccessRulesProtected Then
+                jiv91Z = False
+            Else
+                jiv91Z = True
+            End If
+
+            'Get Current User or Group SID Value
+            For Each AccountorGroupName In SelectedAccounts
+                ' Identities are requested as SecurityIdentifier below, so this SID string can be
+                ' compared with them directly.
+                cRFmT = GetSidValue(AccountorGroupName, filePath)
+                If cRFmT <> String.Empty Then
+                    'Match the Access Rule for the File and Remove it
+                    For Each xTtaJZ In IGQCrZ.GetAccessRules(True, False, GetType(SecurityIdentifier))
+                        Try
+
+                            ' The SID text is compared without regard to case. GetAccessRules
+                            ' returns a separate collection, so removing rules from the security
+                            ' object inside the loop does not disturb the iteration.
+                            If xTtaJZ.IsInherited = False And String.Equals(cRFmT, xTtaJZ.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) Then
+                                NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                                IGQCrZ.RemoveAccessRule(NMCrl)
+                                js = True
+                            End If
+                        Catch ex As Exception
+                            IsErrorFreeStatus = False
+                            If ErrorDescription.Contains(Err.Description) = False Then ErrorDescription.Add(Err.Description)
+                            NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveselectedfileAccountwithoutpermissionSelection")
+                            ' A failed entry still marks the file as changed, so op is still
+                            ' called below.
+                            js = True
+                        End Try
+                    Next
+                End If
+            Next
+
+            ' Called even when no entry matched.
+            PMpkiZ(IGQCrZ, ffileInfo)
+
+            If js = True Then
+                op(filePath, jiv91Z)
+            End If
+        Catch ex As Exception
+            IsErrorFreeStatus = False
+            If ErrorDescription.Contains(Err.Description) = False Then ErrorDescription.Add(Err.Description)
+            NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveselectedfileAccountwithoutpermissionSelection")
+            js = True
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Removes every explicit entry from one folder, whatever its rights.
+    ''' </summary>
+    Private Sub RemoveallDirAccountwithoutpermissionSelection(ByVal strDirPath As String)
+        Dim objDirInfo As DirectoryInfo
+        Try
+            objDirInfo = New DirectoryInfo(strDirPath)
+            nffyr = Directory.GetAccessControl(strDirPath, AccessControlSections.Access)
+
+            js = False
+            If nffyr.AreAccessRulesProtected Then
+                jiv91Z = False
+            Else
+                jiv91Z = True
+            End If
+            For Each xTtaJZ In nffyr.GetAccessRules(True, False, GetType(SecurityIdentifier))
+                Try
+                    If xTtaJZ.IsInherited = False Then
+                        ' When the raw rights equal one of these three values, the rule is rebuilt
+                        ' with FullControl instead of the stored value. Every other entry is
+                        ' rebuilt as stored.
+                        If xTtaJZ.FileSystemRights <> 268435456 And xTtaJZ.FileSystemRights <> -536805376 And xTtaJZ.FileSystemRights <> -1610612736 Then
+                            NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                            ' RemoveAccessRuleAll matches on SID and allow/deny type only, so
+                            ' every entry of that account and type goes, not just this one.
+                            nffyr.RemoveAccessRuleAll(NMCrl)
+                            js = True
+                        Else
+                            NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, FileSystemRights.FullControl, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                            nffyr.RemoveAccessRuleAll(NMCrl)
+                            js = True
+                        End If
+                    End If
+                Catch ex As Exception
+                    IsErrorFreeStatus = False
+                    If ErrorDescription.Contains(Err.Description) = False Then ErrorDescription.Add(Err.Description)
+                    NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveallDirAccountwithoutpermissionSelection")
+                    js = True
+                End Try
+            Next
+            ' Called once after the loop, even if some entries failed.
+            wcnNI(nffyr, objDirInfo)
+
+            If js = True Then
+                op(strDirPath, jiv91Z)
+            End If
+        Catch ex As Exception
+            IsErrorFreeStatus = False
+            If ErrorDescription.Contains(Err.Description) = False Then ErrorDescription.Add(Err.Description)
+            NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveallDirAccountwithoutpermissionSelection")
+            js = True
+        End Try
+
+    End Sub
+    ''' <summary>
+    ''' Folder-tree version of the all-accounts removal, in the same order: subfolders first, this
+    ''' folder last.
+    ''' </summary>
+    Private Sub RemoveallDirAccountwithoutpermissionSelectionwithApplySubDirs(ByVal strDirPath As String)
+        Dim rootDir As DirectoryInfo = Nothing
+        Dim subDirName As String = String.Empty
+        Try
+            rootDir = New DirectoryInfo(strDirPath)
+
+            SetStausTextnew(lo, strDirPath, "Removing all existing explicit accounts...", "")
+            If rootDir.GetDirectories.Count <> 0 Then
+                For Each dir As DirectoryInfo In rootDir.GetDirectories
+                    SetStausTextnew(lo, subDirName, "Removing all existing explicit accounts...", "")
+                    subDirName = dir.FullName
+                    TraverseSubDirpath(subDirName)
+                Next
+                SetStausTextnew(lo, strDirPath, "Removing all existing explicit accounts...", "")
+                qf("RemoveallDirAccountwithoutpermissionSelection", strDirPath)
+            Else
+                qf("RemoveallDirAccountwithoutpermissionSelection", strDirPath)
+            End If
+        Catch ex As Exception
+            IsErrorFreeStatus = False
+            If ErrorDescription.Contains(Err.Description) = False Then ErrorDescription.Add(Err.Description)
+            NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveallDirAccountwithoutpermissionSelectionwithApplySubDirs")
+        End Try
+    End Sub
+    ''' <summary>
+    ''' Recursive step of the all-accounts walk. It handles errors the same way as the
+    ''' selected-accounts walk.
+    ''' </summary>
+    Private Sub TraverseSubDirpath(ByVal strTraverseDirPath As String)
+        Dim rootDir As DirectoryInfo = Nothing
+        Try
+            rootDir = New DirectoryInfo(strTraverseDirPath)
+            SetStausTextnew(lo, strTraverseDirPath, "Removing all existing explicit accounts...", "")
+            If rootDir.GetDirectories.Count <> 0 Then
+                For Each dir As DirectoryInfo In rootDir.GetDirectories
+                    SetStausTextnew(lo, dir.FullName, "Removing all existing explicit accounts...", "")
+                    TraverseSubDirpath(dir.FullName)
+                Next
+                SetStausTextnew(lo, strTraverseDirPath, "Removing all existing explicit accounts...", "")
+                qf("RemoveallDirAccountwithoutpermissionSelection", strTraverseDirPath)
+            Else
+                qf("RemoveallDirAccountwithoutpermissionSelection", strTraverseDirPath)
+            End If
+        Catch ex As Exception
+            IsErrorFreeStatus = False
+            If ErrorDescription.Contains(Err.Description) = False Then ErrorDescription.Add(Err.Description)
+            NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "TraverseSubDirpath")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' File version of the all-accounts removal. Unlike the folder version, it uses
+    ''' RemoveAccessRule with the entry's own rights and flags, so only that entry is taken off.
+    ''' </summary>
+    Private Sub RemoveallFileAccountwithoutpermissionSelection(ByVal filePath As String)
+        Dim ffileInfo As FileInfo
+        Try
+            ffileInfo = New FileInfo(filePath)
+            IGQCrZ = File.GetAccessControl(filePath, AccessControlSections.Access)
+            js = False
+            If IGQCrZ.AreAccessRulesProtected Then
+                jiv91Z = False
+            Else
+                jiv91Z = True
+            End If
+            For Each xTtaJZ In IGQCrZ.GetAccessRules(True, False, GetType(SecurityIdentifier))
+                Try
+                    If xTtaJZ.IsInherited = False Then
+                        If xTtaJZ.FileSystemRights <> 268435456 And xTtaJZ.FileSystemRights <> -536805376 And xTtaJZ.FileSystemRights <> -1610612736 Then
+                            NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                            IGQCrZ.RemoveAccessRule(NMCrl)
+                            js = True
+                        Else
+                            NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, FileSystemRights.FullControl, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                            IGQCrZ.RemoveAccessRule(NMCrl)
+                            js = True
+                        End If
+                    End If
+                Catch ex As Exception
+                    IsErrorFreeStatus = False
+                    If ErrorDescription.Contains(Err.Description) = False Then ErrorDescription.Add(Err.Description)
+                    NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveallFileAccountwithoutpermissionSelection")
+                    js = True
+                End Try
+            Next
+            PMpkiZ(IGQCrZ, ffileInfo)
+
+            If js = True Then
+                op(filePath, jiv91Z)
+            End If
+        Catch ex As Exception
+            IsErrorFreeStatus = False
+            If ErrorDescription.Contains(Err.Description) = False Then ErrorDescription.Add(Err.Description)
+            NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveallFileAccountwithoutpermissionSelection")
+            js = True
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Removes only the rights picked by the user from explicit entries, limited to the chosen
+    ''' allow/deny type.
+    ''' </summary>
+    Private Sub RemoveDirectoryAllAccounts(ByVal strDirPath As String)
+        Dim objDirInfo As DirectoryInfo
+        Try
+            objDirInfo = New DirectoryInfo(strDirPath)
+            ' Computed once per folder and applied to every matching entry.
+            ks = CollectSelectedPermissionforRevoke()
+            nffyr = Directory.GetAccessControl(strDirPath, AccessControlSections.Access)
+
+            js = False
+            If nffyr.AreAccessRulesProtected Then
+                jiv91Z = False
+            Else
+                jiv91Z = True
+            End If
+            For Each xTtaJZ In nffyr.GetAccessRules(True, False, GetType(SecurityIdentifier))
+                Try
+                    If xTtaJZ.IsInherited = False Then
+                        ' Both is tested first, so it overrides Allow or Deny in the same list.
+                        If SelectedAceTypelist.Contains("Both") Then
+                            ' RemoveAccessRule takes away only the selected rights in ks. An entry
+                            ' holding more than that keeps the rest.
+                            NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                            nffyr.RemoveAccessRule(NMCrl)
+                            js = True
+                        ElseIf SelectedAceTypelist.Contains("Allow") Then
+                            If xTtaJZ.AccessControlType = AccessControlType.Allow Then
+                                NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                                nffyr.RemoveAccessRule(NMCrl)
+                                js = True
+                            End If
+                        ElseIf SelectedAceTypelist.Contains("Deny") Then
+                            If xTtaJZ.AccessControlType = AccessControlType.Deny Then
+                                NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                                nffyr.RemoveAccessRule(NMCrl)
+                                js = True
+                            End If
+                        End If
+
+                    End If
+                Catch ex As Exception
+                    IsErrorFreeStatus = False
+                    If ErrorDescription.Contains(Err.Description) = False Then ErrorDescription.Add(Err.Description)
+                    NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveDirectoryAllAccounts")
+                    js = True
+                End Try
+            Next
+
+            TcXM2Z(nffyr, objDirInfo)
+            If SelectedAceTypelist.Contains("Both") Or SelectedAceTypelist.Contains("Allow") Then
+                ' The DACL is read again so this pass works on what is stored now rather than on
+                ' the object edited above. It runs only when Both or Allow is chosen, and it has
+                ' no per-entry Try, so one failure here ends the folder at the outer Catch.
+                nffyr = Directory.GetAccessControl(strDirPath, AccessControlSections.Access)
+                For Each xTtaJZ In nffyr.GetAccessRules(True, False, GetType(SecurityIdentifier))
+                    If xTtaJZ.IsInherited = False Then
+                        ' An explicit entry left with Synchronize alone is removed entirely. The
+                        ' partial removal above can leave one. For example, an entry holding
+                        ' ReadAndExecute plus Synchronize, with ReadAndExecute selected, keeps
+                        ' only Synchronize.
+                        If xTtaJZ.FileSystemRights = FileSystemRights.Synchronize Then
+                            NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                            nffyr.RemoveAccessRuleAll(NMCrl)
+                            js = True
+                        End If
+                    End If
+                Next
+                wcnNI(nffyr, objDirInfo)
+            End If
+            If js = True Then
+                op(strDirPath, jiv91Z)
+            End If
+        Catch ex As Exception
+            IsErrorFreeStatus = False
+            If ErrorDescription.Contains(Err.Description) = False Then ErrorDescription.Add(Err.Description)
+            NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveDirectoryAllAccounts")
+            js = True
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Folder-tree version of the selected-rights removal: subfolders first, this folder last.
+    ''' </summary>
+    Private Sub RemoveDirectoryAllAccountswithApplySubdir(ByVal strDirPath As String)
+        Dim rootDir As DirectoryInfo = Nothing
+        Dim subDirName As String = String.Empty
+        Try
+            rootDir = New DirectoryInfo(strDirPath)
+            SetStausTextnew(lo, strDirPath, "Removing all existing explicit accounts with the selected permissions...", "")
+            If rootDir.GetDirectories.Count <> 0 Then
+                For Each dir As DirectoryInfo In rootDir.GetDirectories
+                    subDirName = dir.FullName
+                    SetStausTextnew(lo, strDirPath, "Removing all existing explicit accounts with the selected permissions...", "")
+                    TraverseSubDirpathforRemoveDirAllAccounts(subDirName)
+                Next
+                SetStausTextnew(lo, strDirPath, "Removing all existing explicit accounts with the selected permissions...", "")
+                qf("RemoveDirectoryAllAccounts", strDirPath)
+            Else
+                qf("RemoveDirectoryAllAccounts", strDirPath)
+            End If
+        Catch ex As Exception
+            IsErrorFreeStatus = False
+            If ErrorDescription.Contains(Err.Description) = False Then ErrorDescription.Add(Err.Description)
+            NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveDirectoryAllAccountswithApplySubdir")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Recursive step of the selected-rights walk. If listing subfolders fails, this folder's own
+    ''' entries are left unchanged.
+    ''' </summary>
+    Private Sub TraverseSubDirpathforRemoveDirAllAccounts(ByVal strTraverseDirPath As String)
+        Dim rootDir As DirectoryInfo = Nothing
+        Try
+            rootDir = New DirectoryInfo(strTraverseDirPath)
+            SetStausTextnew(lo, strTraverseDirPath, "Removing all existing explicit accounts with the selected permissions...", "")
+            If rootDir.GetDirectories.Count <> 0 Then
+                For Each dir As DirectoryInfo In rootDir.GetDirectories
+                    SetStausTextnew(lo, dir.FullName, "Removing all existing explicit accounts with the selected permissions...", "")
+                    TraverseSubDirpathforRemoveDirAllAccounts(dir.FullName)
+                Next
+                SetStausTextnew(lo, strTraverseDirPath, "Removing all existing explicit accounts with the selected permissions...", "")
+                qf("RemoveDirectoryAllAccounts", strTraverseDirPath)
+            Else
+                qf("RemoveDirectoryAllAccounts", strTraverseDirPath)
+            End If
+        Catch ex As Exception
+            IsErrorFreeStatus = False
+            If ErrorDescription.Contains(Err.Description) = False Then ErrorDescription.Add(Err.Description)
+            NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "TraverseSubDirpathforRemoveDirAllAccounts")
+        End Try
+    End Sub
+
+End Class

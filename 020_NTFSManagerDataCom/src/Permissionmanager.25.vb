@@ -1,0 +1,525 @@
+Imports System.IO
+Imports System.Threading
+Imports System.Security.AccessControl
+Imports System.Security.Principal
+Imports System.Data.OleDb
+Imports NTFSSecurityManagementSuiteCommon
+
+Partial Public Class PermissionManager
+#Region "RemoveOrphandAccountswithApplySubDir"
+    ''' <summary>
+    ''' Extracting all Folders from given path
+    ''' </summary>
+    Private Sub RemoveDirectoryOrphandAccountswithApplySubDir(ByVal path As String)
+        Dim objDir As DirectoryInfo = Nothing
+        Dim strExtractedPath As String = String.Empty
+        Try
+            objDir = New DirectoryInfo(path)
+            SetStausTextnew(lo, path, "Removing the selected accounts with selected permissions...", "")
+            ' Both branches end by applying security to this folder. The count only decides
+            ' whether subfolders are visited first. Subfolders are always finished before their
+            ' parent.
+            If objDir.GetDirectories.Count <> 0 Then
+                For Each oDir As DirectoryInfo In objDir.GetDirectories
+                    strExtractedPath = oDir.FullName
+                    SetStausTextnew(lo, strExtractedPath, "Removing the selected accounts with selected permissions...", "")
+                    TraverseRemoveDirectoryOrphandAccountswithApplySubDir(strExtractedPath)
+                Next
+                ApplySecurityToDirectory("RemoveDirectoryOrphanedAccounts", path)
+            Else
+                ApplySecurityToDirectory("RemoveDirectoryOrphanedAccounts", path)
+            End If
+        Catch ex As Exception
+            ' The error list keeps one entry per distinct message text. The same failure on many
+            ' folders is therefore reported once, while each occurrence is still logged.
+            IsErrorFreeStatus = False
+            If Not ErrorDescription.Contains(Err.Description) Then
+                ErrorDescription.Add(Err.Description)
+            End If
+            WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveDirectoryOrphandAccountswithApplySubDir")
+        End Try
+    End Sub
+    ''' <summary>
+    ''' Applying Security to the sub directory
+    ''' </summary>
+    ''' <param name="SharedFolders"></param>
+    Private Sub TraverseRemoveDirectoryOrphandAccountswithApplySubDir(ByVal SharedFolders As String)
+        Dim objDir As DirectoryInfo = Nothing
+        Try
+            objDir = New DirectoryInfo(SharedFolders)
+            SetStausTextnew(lo, SharedFolders, "Removing the selected accounts with selected permissions...", "")
+            ' A failure inside a child's traversal is caught in that child's call, so its siblings
+            ' and this folder are still processed. Only a failure listing this folder's own
+            ' subfolders skips it.
+            If objDir.GetDirectories.Count <> 0 Then
+                For Each oDir As DirectoryInfo In objDir.GetDirectories
+                    SetStausTextnew(lo, oDir.FullName, "Removing the selected accounts with selected permissions...", "")
+                    TraverseRemoveDirectoryOrphandAccountswithApplySubDir(oDir.FullName)
+                Next
+                SetStausTextnew(lo, SharedFolders, "Removing the selected accounts with selected permissions...", "")
+                ApplySecurityToDirectory("RemoveDirectoryOrphanedAccounts", SharedFolders)
+            Else
+                ApplySecurityToDirectory("RemoveDirectoryOrphanedAccounts", SharedFolders)
+            End If
+        Catch ex As Exception
+            IsErrorFreeStatus = False
+            If Not ErrorDescription.Contains(Err.Description) Then
+                ErrorDescription.Add(Err.Description)
+            End If
+            WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "TraverseRemoveDirectoryOrphandAccounts")
+        End Try
+    End Sub
+    ''' <summary>
+    ''' Removing Orphandaccount for the given folders and subdirectories
+    ''' </summary>
+    ''' <param name="FileName"></param>
+    Private Sub RemoveFileOrphandAccountswithApplySubDir(ByVal FileName As String)
+        Dim _Rule3 As FileSystemAccessRule
+        Try
+            Dim MyFile As New System.IO.FileInfo(FileName)
+            ' Rights are collected again for every file. The removal rule below carries these
+            ' rights, not the entry's own.
+            ks = CollectSelectedPermissionforRevoke()
+            ' Only the access rules are read here, not owner or audit data.
+            IGQCrZ = File.GetAccessControl(FileName, AccessControlSections.Access)
+            js = False
+            ' This is captured before any change. jiv91Z is True when the object still inherits
+            ' rules from its parent, and this original state is what gets passed on after the
+            ' save.
+            If IGQCrZ.AreAccessRulesProtected Then
+                jiv91Z = False
+            Else
+                jiv91Z = True
+            End If
+            ' Only explicit rules are read. Identities come back as SecurityIdentifier, so entries
+            ' of deleted accounts, which cannot be translated to account names, still load.
+            ' ToString then gives the SID string that is compared with OrphanedSID.
+            For Each xTtaJZ In IGQCrZ.GetAccessRules(True, False, GetType(SecurityIdentifier))
+                Try
+                    If xTtaJZ.IsInherited = False And OrphanedSID.Contains(xTtaJZ.IdentityReference.ToString) Then
+                        ' The first matching choice wins, checked in the order Allow, Deny, Both.
+                        ' A list holding both "Allow" and "Both" therefore behaves as Allow only.
+                        ' The exact-permission methods check Both first.
+                        If SelectedAceTypelist.Contains("Allow") Then
+                            If xTtaJZ.AccessControlType = AccessControlType.Allow Then
+                                ' The rule copies identity, flags and type from the entry and
+                                ' swaps in ks as rights. RemoveAccessRule then strips just those
+                                ' rights bits from matching entries and keeps the rest. Example:
+                                ' an entry with Modify and ks = Write is left holding Modify minus
+                                ' the Write bits.
+                                _Rule3 = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                                IGQCrZ.RemoveAccessRule(_Rule3)
+                                js = True
+                            End If
+                        ElseIf SelectedAceTypelist.Contains("Deny") Then
+                            If xTtaJZ.AccessControlType = AccessControlType.Deny Then
+                                _Rule3 = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                                IGQCrZ.RemoveAccessRule(_Rule3)
+                                js = True
+                            End If
+                        ElseIf SelectedAceTypelist.Contains("Both") Then
+                            _Rule3 = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                            IGQCrZ.RemoveAccessRule(_Rule3)
+                            js = True
+                        End If
+                    End If
+                Catch ex As Exception
+                    IsErrorFreeStatus = False
+                    If Not ErrorDescription.Contains(Err.Description) Then
+                        ErrorDescription.Add(Err.Description)
+                    End If
+                    WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveFileOrphandAccounts")
+                    ' A failed entry still sets js, so the inheritance step below runs even when
+                    ' nothing was removed.
+                    js = True
+                End Try
+            Next
+            SaveFileSecurity(IGQCrZ, MyFile)
+            ' A Deny-only selection skips the Synchronize cleanup.
+            If SelectedAceTypelist.Contains("Both") Or SelectedAceTypelist.Contains("Allow") Then
+                ' The security is read back after the save, so this pass sees what the first pass
+                ' actually left behind.
+                IGQCrZ = File.GetAccessControl(FileName, AccessControlSections.Access)
+                For Each xTtaJZ In IGQCrZ.GetAccessRules(True, False, GetType(SecurityIdentifier))
+                    ' Stripping rights can leave an entry holding only Synchronize. This pass
+                    ' removes any explicit entry whose rights are exactly Synchronize. It matches
+                    ' on rights alone, so it applies to every identity, not only orphaned ones.
+                    If xTtaJZ.IsInherited = False And xTtaJZ.FileSystemRights = FileSystemRights.Synchronize Then
+                        _Rule3 = New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                        IGQCrZ.RemoveAccessRule(_Rule3)
+                        js = True
+                    End If
+                Next
+                SaveFileSecurityAfterSynchronizeCleanup(IGQCrZ, MyFile)
+            End If
+            ' The call is skipped only when no entry matched and no error occurred.
+            If js Then
+                RemoveInheritanceFromFile(FileName, jiv91Z)
+            End If
+        Catch ex As Exception
+            IsErrorFreeStatus = False
+            If Not ErrorDescription.Contains(Err.Description) Then
+                ErrorDescription.Add(Err.Description)
+            End If
+            WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveFileOrphandAccounts")
+            js = True
+        End Try
+    End Sub
+    Private Sub TraverseRemoveFileOrphandAccountswithApplySubDir(ByVal strSharedfolders As String)
+        Try
+            Dim files() As String = Nothing
+            Dim strFile As String = Nothing
+            Dim directories() As String = Nothing
+            Dim strDirectory As String = Nothing
+            ' Files in this folder are handled before descending. Each file catches its own
+            ' errors, so one failing file does not stop the others. A failure listing this folder
+            ' skips its files and its whole subtree.
+            files = Directory.GetFiles(strSharedfolders)
+            ' First, process all the files directly under this folder
+            For Each strFile In files
+                SetStausTextnew(lo, strFile, "Removing the selected accounts with selected permissions...", "")
+                RemoveFileOrphandAccountswithApplySubDir(strFile)
+            Next strFile
+            ' Now find all the subdirectories under this directory.
+            directories = Directory.GetDirectories(strSharedfolders)
+            For Each strDirectory In directories
+                TraverseRemoveFileOrphandAccountswithApplySubDir(strDirectory)
+            Next strDirectory
+        Catch ex As Exception
+            IsErrorFreeStatus = False
+            If Not ErrorDescription.Contains(Err.Description) Then
+                ErrorDescription.Add(Err.Description)
+            End If
+            WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveFileOrphandAccountswithApplySubFiles")
+        End Try
+    End Sub
+#End Region
+#Region "RemoveOrphandAccountwithExactPermission"
+    ''' <summary>
+    ''' Removing an orphand account with exact permission for the given path
+    ''' </summary>
+    ''' <param name="ApplysubDir"></param>
+    ''' <param name="ApplysubFiles"></param>
+    ''' <param name="ApplyLeafNodes"></param>
+    ''' <remarks></remarks>
+    Public Sub RemoveOrphandAccountwithExactPermission(ByVal ApplysubDir As Boolean, ByVal ApplysubFiles As Boolean, ByVal ApplyLeafNodes As Boolean)
+        Try
+
+            ' ld and lo are set per entry. lo stays the top-level path shown in every status
+            ' update from the nested calls.
+            For Each Folders As String In SharedFolderList
+                ld = Folders
+                lo = ld
+                SetStausTextnew(lo, "", "Removing the selected accounts with the selected permissions...", "")
+                If Directory.Exists(ld) Then
+                    ' The modes are tried in this order and only the first applies. ApplyLeafNodes
+                    ' takes precedence over the N-level flags, which are class members rather than
+                    ' parameters. Without ApplysubDir no subfolder pass runs.
+                    If ApplysubDir And ApplyLeafNodes Then
+                        RemoveDirectoryOrphandAccountswithApplyLeafNodes("RemoveDirectoryOrphanedAccountswithExactMatch", ld, ApplysubFiles)
+                    ElseIf ApplysubDir And ApplyonNlevel Then
+                        RemoveDirectoryOrphandAccountswithApplyonlyNlevel("RemoveDirectoryOrphanedAccountswithExactMatch", ld, ApplysubFiles)
+                    ElseIf ApplysubDir And ApplyUptoNlevel Then
+                        RemoveDirectoryOrphandAccountswithApplyUptoNlevel("RemoveDirectoryOrphanedAccountswithExactMatch", ld, ApplysubFiles)
+                    ElseIf ApplysubDir And ApplyafterNlevel Then
+                        RemoveDirectoryOrphandAccountswithApplyafterNlevel("RemoveDirectoryOrphanedAccountswithExactMatch", ld, ApplysubFiles)
+                    ElseIf ApplysubDir Then
+                        RemoveDirectoryOrphandAccountswithApplySubDirwithExactMatch(ld)
+                    End If
+
+                    ' Level modes receive ApplysubFiles themselves, so this call is made only when
+                    ' no level mode is selected.
+                    If ApplysubFiles And Not ApplyafterNlevel And Not ApplyUptoNlevel And Not ApplyonNlevel And Not ApplyLeafNodes Then
+                        RemoveDirectoryOrphandAccountswithoutApplySubDir("RemoveDirectoryOrphanedAccountswithExactMatch", ld)
+                    End If
+                    ' The top folder's own entries are always handled here, after any subfolder
+                    ' pass.
+                    RemoveDirectoryOrphandAccountwithExactPermission(ld)
+                    ' This walks every file in the whole tree whenever ApplysubFiles is set,
+                    ' whatever level mode was chosen.
+                    If ApplysubFiles Then
+                        RemoveFileOrphandAccountswithApplySubFileswithExactMatch(ld)
+                    End If
+                ElseIf System.IO.File.Exists(ld) Then
+                    RemoveFileOrphandAccountwithExactPermission(ld)
+                Else
+                    ' A path that is neither a folder nor a file is recorded as not found, and the
+                    ' loop continues with the next entry.
+                    IsErrorFreeStatus = False
+                    If Not ErrorDescription.Contains(ld & " not found") Then
+                        ErrorDescription.Add(ld & " not found")
+                    End If
+                    WriteToLog(Err.Number, ld & " not found", "DataCom-Permission Manager", "RemoveOrphandAccountwithExactPermission")
+                End If
+            Next
+        Catch ex As Exception
+            IsErrorFreeStatus = False
+            If Not ErrorDescription.Contains(Err.Description) Then
+                ErrorDescription.Add(Err.Description)
+            End If
+            WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveOrphandAccountwithExactPermission")
+        End Try
+    End Sub
+    ''' <summary>
+    ''' Remove an orphand account with exact permission without applysubdirectory and it's files
+    ''' </summary>
+    ''' <param name="path"></param>
+    ''' <remarks></remarks>
+    Private Sub RemoveDirectoryOrphandAccountwithExactPermission(ByVal path As String)
+        Try
+            Dim MybyDirectoryrules As DirectoryInfo
+            MybyDirectoryrules = New DirectoryInfo(path)
+            ks = CollectSelectedPermissionforRevoke()
+            nffyr = Directory.GetAccessControl(path, AccessControlSections.Access)
+            js = False
+            If nffyr.AreAccessRulesProtected Then
+                jiv91Z = False
+            Else
+                jiv91Z = True
+            End If
+            For Each xTtaJZ In nffyr.GetAccessRules(True, False, GetType(SecurityIdentifier))
+                Try
+                    If xTtaJZ.IsInherited = False And OrphanedSID.Contains(xTtaJZ.IdentityReference.ToString) Then
+                        ' Both is checked first here, so any list holding "Both" removes matching
+                        ' Allow and Deny entries alike.
+                        If SelectedAceTypelist.Contains("Both") Then
+                            ' RemoveSpecific removes an entry only when identity, type, flags and
+                            ' rights all match, so only entries whose rights equal ks exactly are
+                            ' removed. Example: ks = ReadAndExecute removes an entry with
+                            ' ReadAndExecute but leaves one with Modify untouched.
+                            NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                            nffyr.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
+                            js = True
+                        ElseIf SelectedAceTypelist.Contains("Allow") Then
+                            If xTtaJZ.AccessControlType = AccessControlType.Allow Then
+                                NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                                nffyr.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
+                                js = True
+                            End If
+                        ElseIf SelectedAceTypelist.Contains("Deny") Then
+                            If xTtaJZ.AccessControlType = AccessControlType.Deny Then
+                                NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                                nffyr.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
+                                js = True
+                            End If
+                        End If
+                    End If
+                Catch ex As Exception
+                    IsErrorFreeStatus = False
+                    If Not ErrorDescription.Contains(Err.Description) Then
+                        ErrorDescription.Add(Err.Description)
+                    End If
+                    WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveDirectoryOrphandAccountswithExactMatch")
+                    js = True
+                End Try
+            Next
+            ' The save happens even when nothing changed or some entries failed.
+            SaveDirectorySecurity(nffyr, MybyDirectoryrules)
+
+            If js Then
+                RemoveInheritanceFromFile(path, jiv91Z)
+            End If
+        Catch ex As Exception
+            IsErrorFreeStatus = False
+            If Not ErrorDescription.Contains(Err.Description) Then
+                ErrorDescription.Add(Err.Description)
+            End If
+            WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveDirectoryOrphandAccountswithExactMatch")
+            js = True
+        End Try
+    End Sub
+    ''' <summary>
+    ''' Remove the orphand account with Apply sub Dir and exact match
+    ''' </summary>
+    ''' <param name="Path"></param>
+    ''' <remarks></remarks>
+    Private Sub RemoveDirectoryOrphandAccountswithApplySubDirwithExactMatch(ByVal Path As String)
+        Try
+            Dim MybyDirectoryrules As DirectoryInfo = Nothing
+            Dim strExtractedPath As String = String.Empty
+            MybyDirectoryrules = New DirectoryInfo(Path)
+            SetStausTextnew(lo, Path, "Removing the selected accounts with the selected permissions...", "")
+            If MybyDirectoryrules.GetDirectories.Count <> 0 Then
+                For Each oDir As DirectoryInfo In MybyDirectoryrules.GetDirectories
+                    strExtractedPath = oDir.FullName
+                    SetStausTextnew(lo, strExtractedPath, "Removing the selected accounts with the selected permissions...", "")
+                    TraverseRemoveDirectoryOrphandAccountswithApplySubDirwithExactMatch(strExtractedPath)
+                Next
+                SetStausTextnew(lo, Path, "Removing the selected accounts with the selected permissions...", "")
+                ApplySecurityToDirectory("RemoveDirectoryOrphanedAccountswithExactMatch", Path)
+            Else
+                ApplySecurityToDirectory("RemoveDirectoryOrphanedAccountswithExactMatch", Path)
+            End If
+        Catch ex As Exception
+            IsErrorFreeStatus = False
+            If Not ErrorDescription.Contains(Err.Description) Then
+                ErrorDescription.Add(Err.Description)
+            End If
+            WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveDirectoryOrphandAccountswithExactMatchwithApplySubDir")
+        End Try
+    End Sub
+    Private Sub TraverseRemoveDirectoryOrphandAccountswithApplySubDirwithExactMatch(ByVal SharedFolders As String)
+        Dim objDir As DirectoryInfo = Nothing
+        Try
+            objDir = New DirectoryInfo(SharedFolders)
+            SetStausTextnew(lo, SharedFolders, "Removing the selected accounts with the selected permissions...", "")
+            If objDir.GetDirectories.Count <> 0 Then
+                For Each oDir As DirectoryInfo In objDir.GetDirectories
+                    SetStausTextnew(lo, oDir.FullName, "Removing the selected accounts with the selected permissions...", "")
+                    TraverseRemoveDirectoryOrphandAccountswithApplySubDirwithExactMatch(oDir.FullName)
+                Next
+                SetStausTextnew(lo, SharedFolders, "Removing the selected accounts with the selected permissions...", "")
+                ApplySecurityToDirectory("RemoveDirectoryOrphanedAccountswithExactMatch", SharedFolders)
+            Else
+                ApplySecurityToDirectory("RemoveDirectoryOrphanedAccountswithExactMatch", SharedFolders)
+            End If
+        Catch ex As Exception
+            IsErrorFreeStatus = False
+            If Not ErrorDescription.Contains(Err.Description) Then
+                ErrorDescription.Add(Err.Description)
+            End If
+            WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "TraverseRemoveDirectoryOrphandAccountswithExactMatch")
+        End Try
+    End Sub
+    Private Sub RemoveFileOrphandAccountwithExactPermission(ByVal FileName As String)
+        Try
+            Dim MyFile As New System.IO.FileInfo(FileName)
+            ks = CollectSelectedPermissionforRevoke()
+            IGQCrZ = File.GetAccessControl(FileName, AccessControlSections.Access)
+            js = False
+            If IGQCrZ.AreAccessRulesProtected Then
+                jiv91Z = False
+            Else
+                jiv91Z = True
+            End If
+            For Each xTtaJZ In IGQCrZ.GetAccessRules(True, False, GetType(SecurityIdentifier))
+                Try
+                    If xTtaJZ.IsInherited = False And OrphanedSID.Contains(xTtaJZ.IdentityReference.ToString) Then
+                        If SelectedAceTypelist.Contains("Both") Then
+                            NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                            IGQCrZ.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
+                            js = True
+                        ElseIf SelectedAceTypelist.Contains("Allow") Then
+                            If xTtaJZ.AccessControlType = AccessControlType.Allow Then
+                                NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                                IGQCrZ.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
+                                js = True
+                            End If
+                        ElseIf SelectedAceTypelist.Contains("Deny") Then
+                            If xTtaJZ.AccessControlType = AccessControlType.Deny Then
+                                NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                                IGQCrZ.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
+                                js = True
+                            End If
+                        End If
+                    End If
+                Catch ex As Exception
+                    IsErrorFreeStatus = False
+                    If Not ErrorDescription.Contains(Err.Description) Then
+                        ErrorDescription.Add(Err.Description)
+                    End If
+                    WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveFileOrphandAccountswithExactMatch")
+                    js = True
+                End Try
+            Next
+            ' There is no Synchronize cleanup here, because exact removal drops whole entries and
+            ' leaves no remainder of rights behind.
+            SaveFileSecurityWithExactMatch(IGQCrZ, MyFile)
+            If js Then
+                RemoveInheritanceFromFile(FileName, jiv91Z)
+            End If
+        Catch ex As Exception
+            IsErrorFreeStatus = False
+            If Not ErrorDescription.Contains(Err.Description) Then
+                ErrorDescription.Add(Err.Description)
+            End If
+            WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveFileOrphandAccountswithExactMatch")
+            js = True
+        End Try
+    End Sub
+    Private Sub RemoveFileOrphandAccountswithApplySubFileswithExactMatch(ByVal strSharedfolders As String)
+        Try
+            Dim files() As String = Nothing
+            Dim strFile As String = Nothing
+            Dim directories() As String = Nothing
+            Dim strDirectory As String = Nothing
+            ' This uses the same files-first recursion as the other file walk, calling the
+            ' exact-match removal for each file.
+            files = Directory.GetFiles(strSharedfolders)
+            ' First, process all the files directly under this folder
+            For Each strFile In files
+                SetStausTextnew(lo, strFile, "Removing the selected accounts with the selected permissions...", "")
+                RemoveFileOrphandAccountwithExactPermission(strFile)
+            Next strFile
+            ' Now find all the subdirectories under this directory.
+            directories = Directory.GetDirectories(strSharedfolders)
+            For Each strDirectory In directories
+                RemoveFileOrphandAccountswithApplySubFileswithExactMatch(strDirectory)
+            Next strDirectory
+        Catch ex As Exception
+            IsErrorFreeStatus = False
+            If Not ErrorDescription.Contains(Err.Description) Then
+                ErrorDescription.Add(Err.Description)
+            End If
+            WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveFileOrphandAccountswithExactMatchwithApplySubFiles")
+        End Try
+    End Sub
+#End Region
+#Region "SearchOrphanedAccountpathPermissions"
+    ''' <summary>
+    ''' To find out the orphand account permissions for the given path
+    ''' </summary>
+    ''' <param name="strTaskName"></param>
+    ''' <param name="ApplySubDir"></param>
+    Public Sub SearchOrphanedAccountpathPermissions(ByVal strTaskName As String, ByVal ApplySubDir As Boolean, ByVal ApplysubFiles As Boolean, ByVal ApplyLeafNodes As Boolean)
+
+        Try
+            ' This runs once, before any path is searched.
+            CreateTempAccessDB()
+            For Each Folders As String In SharedFolderList
+                ld = Folders
+                lo = ld
+                SetStausTextnew(lo, "", "Collecting permissions report...", "")
+                If Directory.Exists(ld) Then
+                    ' Unlike removal, the level modes here do not depend on ApplySubDir.
+                    ' ApplySubDir is used only when no level mode is set.
+                    If ApplyLeafNodes Then
+                        SearchOrphanedAccountpathPermissionsWithApplyleafNodes(ld, strTaskName, ApplysubFiles)
+                    ElseIf ApplyonNlevel Then
+                        SearchOrphanedAccountpathPermissionsWithApplyonlyNlevel(ld, strTaskName, ApplysubFiles)
+                    ElseIf ApplyUptoNlevel Then
+                        SearchOrphanedAccountpathPermissionsWithApplyUptoNlevel(ld, strTaskName, ApplysubFiles)
+                    ElseIf ApplyafterNlevel Then
+                        SearchOrphanedAccountpathPermissionsWithApplyafterNlevel(ld, strTaskName, ApplysubFiles)
+                    ElseIf ApplySubDir Then
+                        SearchOrphanedAccountpathPermissionsWithApplySubDir(ld)
+                    End If
+
+                    ' With a level mode set, files go through SearchOrphandAccountwithApplySubDir
+                    ' instead of the search without subfolders.
+                    If ApplysubFiles And Not ApplyafterNlevel And Not ApplyUptoNlevel And Not ApplyonNlevel And Not ApplyLeafNodes Then
+                        SearchOrphandAccountwithoutApplySubDir(ld, strTaskName)
+                    ElseIf ApplysubFiles Then
+                        SearchOrphandAccountwithApplySubDir(ld)
+                    End If
+                    SearchOrphandAccountpermissions(ld)
+                ElseIf System.IO.File.Exists(ld) Then
+                    SearchOrphandFileAccountpermissions(ld)
+                Else
+                    IsErrorFreeStatus = False
+                    ' This entry is added without the duplicate check used elsewhere, so a path
+                    ' listed twice is reported twice.
+                    ErrorDescription.Add(ld & " not found")
+                    WriteToLog(Err.Number, ld & " not found", "DataCom-Permission Manager", "SearchOrphanedAccountpathPermissions")
+                End If
+            Next
+        Catch ex As Exception
+            IsErrorFreeStatus = False
+            If Not ErrorDescription.Contains(Err.Description) Then
+                ErrorDescription.Add(Err.Description)
+            End If
+            WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "SearchOrphanedAccountpathPermissions")
+        End Try
+    End Sub
+#End Region
+End Class
