@@ -87,7 +87,7 @@ Public Class EmailAlerts
             ' below throws. The Catch logs it and no row is inserted.
             Dim messageString As String = ConvertEventRecordToFriendlyMessage(mEventRecord)
             Dim selectQuery As String
-            If ADConnectionManager.BackEndDatabase = DatabaseType.MsAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Dim insertQuery As String = "INSERT INTO {0} ([Host Name], [Domain Name], [Event ID], [Log Path Name], [Event Message], [Mail Alert Status], [ReportGenerated Date]) " & _
                 "VALUES ({1},{2},{3},{4},{5},{6},{7})"
                 selectQuery = String.Format(insertQuery, _
@@ -174,7 +174,7 @@ Public Class EmailAlerts
             Dim whereCondition As String = String.Format("WHERE [{0}] ='{1}' AND [{2}] = '{3}' AND [{4}] = '{5}' AND [{6}] = '{7}'", _
                        "Host Name", Replace(mHostName, "'", "''"), "Domain Name", Replace(mDomainName, "'", "''"), "Event ID", CType(mEventInfoSpecification, EventInfoForAlerts).EventID, "Mail Alert Status", c_queued)
 
-            If ADConnectionManager.BackEndDatabase = DatabaseType.MsAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 Dim totalAlerts As Integer
                 Dim selectQuery As String = String.Format("SELECT COUNT(*) FROM [{0}] ", "NTFS_Listener_Alerts") & whereCondition

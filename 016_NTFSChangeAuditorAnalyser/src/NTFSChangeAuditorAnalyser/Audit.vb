@@ -84,10 +84,10 @@ Public Class Audit
         Dim strDBPath As String
         Try
             objEventLogListen = New NTFSChangeAuditorDataCom.EventLogs()
-            If ADConnectionManager.BackEndDatabase = DB_ENGINE.MSAccessDB Then
+            If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then
                 strDBPath = CurrentPath("", True) & "ChangeAuditor.dat"
                 CheckForServiceMDBTables(strDBPath)
-            ElseIf ADConnectionManager.BackEndDatabase = DB_ENGINE.SQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                 CheckForServiceTables()
             End If
             objEventLogListen.StartListeningForEvents()
@@ -319,7 +319,7 @@ Public Class Audit
                 If status <> ServiceProcess.ServiceControllerStatus.Stopped Then
                     ' True makes the helper wait for the restart, so the result reflects the
                     ' helper's exit code.
-                    If PerformAction(WindowServiceAction.Restart, True) Then
+                    If PerformAction(WindowServiceAction.RestartService, True) Then
                         WriteToLog(Err.Number, "Service Restarted", cstrModuleName, "SynchronizeService")
                     Else
                         WriteToLog(Err.Number, "Service failed to Restart", cstrModuleName, "SynchronizeService")
@@ -366,7 +366,7 @@ Public Class Audit
     Public Function PerformAction(ByVal Action As WindowServiceAction, Optional ByVal IsWaitForAction As Boolean = False) As Boolean Implements IWindowsServiceManager.PerformAction
         ' The service name is quoted because it contains spaces and must reach the helper as one
         ' argument.
-        Return StartConsoleAppForElevatedRights(ConsoleMessageInterpreterSupportedAreas.Service, DoubleQuotes("NTFS Listener Service"), ConsoleMessageInterpreterSupportedMethods.PerformAction, Action, IsWaitForAction)
+        Return StartConsoleAppForElevatedRights(ConsoleMessageInterpreterSupportedAreas.ServiceOperations, DoubleQuotes("NTFS Listener Service"), ConsoleMessageInterpreterSupportedMethods.PerformAction, Action, IsWaitForAction)
     End Function
 
 
@@ -374,7 +374,7 @@ Public Class Audit
     ''' Command is passed through unchanged. The helper's success flag is returned boxed as Object.
     ''' </summary>
     Public Function ExecuteCustomCommand(ByVal Command As Integer) As Object Implements IWindowsServiceManager.ExecuteCustomCommand
-        Return StartConsoleAppForElevatedRights(ConsoleMessageInterpreterSupportedAreas.Service, DoubleQuotes("NTFS Listener Service"), ConsoleMessageInterpreterSupportedMethods.ExecuteCustomCommand, Command)
+        Return StartConsoleAppForElevatedRights(ConsoleMessageInterpreterSupportedAreas.ServiceOperations, DoubleQuotes("NTFS Listener Service"), ConsoleMessageInterpreterSupportedMethods.ExecuteCustomCommand, Command)
     End Function
 
     ''' <summary>
@@ -393,7 +393,7 @@ Public Class Audit
     ''' Returns "Service not found" when the service is absent and Nothing on an exception. States
     ''' other than the three named ones return the enum name, such as StartPending.
     ''' </summary>
-    Public Function ServiceStatus() As String
+    Public Function ServiceStatus() As String Implements IWindowsServiceManager.ServiceStatus
         Dim objService As NTFSChangeAuditorUtility.WindowsService = Nothing
         Try
             objService = New NTFSChangeAuditorUtility.WindowsService("NTFS Listener Service")
@@ -418,7 +418,7 @@ Public Class Audit
         End Try
     End Function
 
-    Public ReadOnly Property Description() As String
+    Public ReadOnly Property Description() As String Implements IWindowsServiceManager.Description
         Get
             Dim objService As NTFSChangeAuditorUtility.WindowsService = Nothing
             objService = New NTFSChangeAuditorUtility.WindowsService("NTFS Listener Service")
@@ -431,28 +431,28 @@ Public Class Audit
     ''' is True only if the helper exits with code 0.
     ''' </summary>
     Public Shared Function InstallService(ByVal MsiAbsolutePath As String) As Boolean
-        Return StartConsoleAppForElevatedRights(ConsoleMessageInterpreterSupportedAreas.Installer, DoubleQuotes(MsiAbsolutePath), ConsoleMessageInterpreterSupportedMethods.Install, Nothing)
+        Return StartConsoleAppForElevatedRights(ConsoleMessageInterpreterSupportedAreas.ServiceInstallations, DoubleQuotes(MsiAbsolutePath), ConsoleMessageInterpreterSupportedMethods.Install, Nothing)
     End Function
 
     Public Shared Function UnInstallService(ByVal MsiAbsolutePath As String) As Boolean
-        Return StartConsoleAppForElevatedRights(ConsoleMessageInterpreterSupportedAreas.Installer, DoubleQuotes(MsiAbsolutePath), ConsoleMessageInterpreterSupportedMethods.UnInstall, Nothing)
+        Return StartConsoleAppForElevatedRights(ConsoleMessageInterpreterSupportedAreas.ServiceInstallations, DoubleQuotes(MsiAbsolutePath), ConsoleMessageInterpreterSupportedMethods.UnInstall, Nothing)
     End Function
 
     Public Shared Function RepairService(ByVal MsiAbsolutePath As String) As Boolean
-        Return StartConsoleAppForElevatedRights(ConsoleMessageInterpreterSupportedAreas.Installer, DoubleQuotes(MsiAbsolutePath), ConsoleMessageInterpreterSupportedMethods.Repair, Nothing)
+        Return StartConsoleAppForElevatedRights(ConsoleMessageInterpreterSupportedAreas.ServiceInstallations, DoubleQuotes(MsiAbsolutePath), ConsoleMessageInterpreterSupportedMethods.Repair, Nothing)
     End Function
 
     ''' <summary>
-    ''' Runs the elevated helper with arguments built by ConsoleMessageInterpreter and reports
+    ''' Runs the elevated helper with arguments built by WindowServiceMessageInterpreter and reports
     ''' success only when it exits with code 0. Any exception is logged and the result is False. The
     ''' process object is disposed on every path.
     ''' </summary>
     Private Shared Function StartConsoleAppForElevatedRights(ByVal Area As ConsoleMessageInterpreterSupportedAreas, ByVal Argument As String, ByVal Method As ConsoleMessageInterpreterSupportedMethods, ByVal ParamArray Parameters() As Object) As Boolean
         Dim objProcess As Process = Nothing
         Try
-            Dim objInterpreter As ConsoleMessageInterpreter
+            Dim objInterpreter As a.WindowServiceMessageInterpreter
             Dim strArguments As String
-            objInterpreter = New ConsoleMessageInterpreter(Area, Argument, Method, Parameters)
+            objInterpreter = New a.WindowServiceMessageInterpreter(Area, Argument, Method, Parameters)
             strArguments = objInterpreter.Interpret()
             objProcess = New Process()
             With objProcess
@@ -482,7 +482,7 @@ Public Class Audit
             ' exception is logged and gives True.
             If NTFSChangeAuditorUtility.WindowsService.IsExists("NTFS Listener Service") Then
                 If NTFSChangeAuditorUtility.WindowsService.IsRunning("NTFS Listener Service") Then
-                    Return StartConsoleAppForElevatedRights(ConsoleMessageInterpreterSupportedAreas.Service, DoubleQuotes("NTFS Listener Service"), ConsoleMessageInterpreterSupportedMethods.PerformAction, WindowServiceAction.Stop, True)
+                    Return StartConsoleAppForElevatedRights(ConsoleMessageInterpreterSupportedAreas.ServiceOperations, DoubleQuotes("NTFS Listener Service"), ConsoleMessageInterpreterSupportedMethods.PerformAction, WindowServiceAction.StopService, True)
                 End If
                 Return True
             End If

@@ -37,10 +37,10 @@ Public Class ConsoleMessageParserActor
 
         Select Case oArea
 
-            Case ConsoleMessageInterpreterSupportedAreas.WINSERVICE
+            Case ConsoleMessageInterpreterSupportedAreas.ServiceOperations
                 Return OperateInstalledWindowsService()
 
-            ' Areas other than WINSERVICE do nothing and report False.
+            ' Areas other than ServiceOperations do nothing and report False.
             Case Else
                 Return False
 
@@ -78,7 +78,7 @@ Public Class ConsoleMessageParserActor
                             Return True
                         End If
 
-                    Case ConsoleMessageInterpreterSupportedMethods.EXECUTECUSTOMACTION
+                    Case ConsoleMessageInterpreterSupportedMethods.ExecuteCustomCommand
                         If str_ActionData.Length = 1 Then
                             Dim iCustomCode As Integer
                             iCustomCode = Integer.Parse(str_ActionData(0))

@@ -185,7 +185,7 @@ Public Class DataHandler
         If Not String.IsNullOrEmpty(GetSQLDbName) Then
             ' NTFS_AUDITOR receives the base name before any computer suffix is added.
             NTFS_AUDITOR = GetSQLDbName
-            If ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.ComputerSpecific Then
+            If ADConnectionManager.SQLDatabaseCreation = NTFSSecurityManagementSuiteCommon.mGlob.SQLDatabaseCreation.MultipleDB Then
                 ' Example: base "Auditor" on computer "HOST1" gives "Auditor-HOST1", so each
                 ' machine gets its own database.
                 GetSQLDbName = GetSQLDbName + "-" + My.Computer.Name

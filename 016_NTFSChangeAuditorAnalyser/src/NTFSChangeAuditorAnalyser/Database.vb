@@ -89,11 +89,11 @@ Public Class Database
                 ' Only SQL and Windows authentication build a connection string. Any other mode
                 ' leaves it empty, so the function returns False without setting ErrorMessage or
                 ' writing to the log.
-                If ADConnectionManager.CurrentAuthMode = NTFSSecurityManagementSuiteCommon.ConnectionManager.AuthenticationMode.SQL Then
+                If ADConnectionManager.CurrentAuthMode = NTFSSecurityManagementSuiteCommon.mGlob.AuthenticationMode.SQLAuthentication Then
                     ' MultipleActiveResultSets lets several open readers share this one
                     ' connection.
                     cnstring = "Data Source=" & ADConnectionManager.SQLServerName & ";Initial catalog=" & databaseName & ";MultipleActiveResultSets= TRUE;uid=" & ADConnectionManager.SQLServerUserName & ";pwd=" & ADConnectionManager.SQLServerUserPassword
-                ElseIf ADConnectionManager.CurrentAuthMode = NTFSSecurityManagementSuiteCommon.ConnectionManager.AuthenticationMode.Windows Then
+                ElseIf ADConnectionManager.CurrentAuthMode = NTFSSecurityManagementSuiteCommon.mGlob.AuthenticationMode.WindowsAuthentication Then
                     cnstring = "Data Source=" & ADConnectionManager.SQLServerName & ";Initial catalog=" & databaseName & ";MultipleActiveResultSets= TRUE;Integrated Security=True"
                 End If
                 If Not String.IsNullOrEmpty(cnstring) Then

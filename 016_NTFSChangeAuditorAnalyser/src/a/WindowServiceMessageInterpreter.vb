@@ -1,6 +1,6 @@
 Imports NTFSSecurityManagementSuiteCommon
 
-Namespace a
+Namespace NTFSChangeAuditorAnalyser.a
 ''' <summary>
 ''' Builds the pipe-separated message that the console parser reads back:
 ''' area|name|method|parameters.
@@ -63,7 +63,7 @@ Friend Class WindowServiceMessageInterpreter
 
                 Throw New InvalidOperationException("Signature for PerformAction doesn't matches")
 
-            Case Channel.ConsoleMessageInterpreterSupportedMethods.EXECUTECUSTOMACTION
+            Case Channel.ConsoleMessageInterpreterSupportedMethods.ExecuteCustomCommand
                 'Parameters: ByVal iCustomActionCode As Integer
                 If TypeOf be_ParametersForMethodCall(0) Is Integer Then
                     Dim CustomActionCode As Integer
@@ -72,7 +72,7 @@ Friend Class WindowServiceMessageInterpreter
                     Return str_FormatedMessageToRepresentObjectMessage.ToString()
                 End If
 
-            Case Channel.ConsoleMessageInterpreterSupportedMethods.INSPECTSERVICE, Channel.ConsoleMessageInterpreterSupportedMethods.INSTALLSERVICE, Channel.ConsoleMessageInterpreterSupportedMethods.UNINSTALLSERVICE
+            Case Channel.ConsoleMessageInterpreterSupportedMethods.Install, Channel.ConsoleMessageInterpreterSupportedMethods.UnInstall, Channel.ConsoleMessageInterpreterSupportedMethods.Repair
                 ' These methods take no parameters, so the message ends with the trailing "|".
                 Return str_FormatedMessageToRepresentObjectMessage.ToString()
 

@@ -81,6 +81,14 @@ Namespace NTFSChangeAuditorAnalyser
         Public GStr_AppPath As String
 #End Region
 
+        ''' <summary>
+        ''' Wraps the text in double quotes, so a value with spaces reaches a command line as one
+        ''' argument.
+        ''' </summary>
+        Public Function DoubleQuotes(ByVal strText As String) As String
+            Return Chr(34) & strText & Chr(34)
+        End Function
+
 #Region "UpdateSharesWithDomainInfo"
         ''' <summary>
         ''' Sets DomainName on every stored share record of one server. Failures are logged, not
@@ -122,7 +130,7 @@ Namespace NTFSChangeAuditorAnalyser
             Dim Rs1 As Object = Nothing
             Dim msql As String = String.Empty
             temp = 0
-            Dim frmme As frmErrorList
+            Dim frmme As a.frmErrormsg
             Dim strErrDescription As String = String.Empty
             ' This is the result when the connection never opens.
             GetReportStatusWithTableName = String.Empty
@@ -132,12 +140,12 @@ Namespace NTFSChangeAuditorAnalyser
                 ' through and returns the empty string set earlier.
                 If DbConnection.State Then
                     Dim tmpSql = ""
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DBSERVER.MSSQL Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.SQLServer Then
                         tmpSql = "Select * from [" & strErrorTableName & "] order by src"
                     End If
                     If NTFSSecurityManagementSuiteCommon.mGlob.HasData(tmpSql, Astr_DbName) = True Then
                         If ABShowMessage Then
-                            frmme = New frmErrorList
+                            frmme = New a.frmErrormsg
 
                             With frmme
                                 .mstr_DbName = Astr_DbName
