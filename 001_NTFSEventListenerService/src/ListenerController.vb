@@ -115,7 +115,7 @@ Public Class ListenerController
     ''' </summary>
     Private Function CheckForEmailAlertSettings(ByRef strErrorDetails As String) As Boolean
         Try
-            Dim objEmailAlertSettings As Common.EmailAlertSettings = Common.Utilities.GetEmailAlertSettingsFromXML()
+            Dim objEmailAlertSettings As List(Of Common.Channel.ListenerMissionSettings) = Common.Utilities.GetEmailAlertSettingsFromXML()
             If objEmailAlertSettings Is Nothing Then
 
                 strErrorDetails = "No alert settings were defined."

@@ -44,6 +44,24 @@ Public Class ListenerService
     Private objWCFService As WCFService
 
     ''' <summary>
+    ''' Hosts the console's WCF endpoint on the port last recorded in WCFHostSettings.xml (8732 when
+    ''' none is recorded), then starts listening on its own thread so the service controller is not
+    ''' kept waiting while the database and alert settings are checked.
+    ''' </summary>
+    Protected Overrides Sub OnStart(ByVal args() As String)
+        Try
+            objWCFService = New WCFService()
+            objWCFService.PortNumber = Channel.Operations.ListenerStatusInfo.GetTCPPortSettings()
+            objWCFService.HostService()
+            myThread = New Threading.Thread(AddressOf m_oController.StartListening)
+            myThread.IsBackground = True
+            myThread.Start()
+            WriteToLog(Err.Number, "Started service", cClassName, "OnStart")
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, cClassName, "OnStart")
+        End Try
+    End Sub
+    ''' <summary>
     ''' The WCF host closes before listening stops, so no console client is left attached to a
     ''' stopped listener.
     ''' </summary>

@@ -42,6 +42,8 @@ Public Class WCFService
                 m_BaseAddress = New Uri(String.Format("net.tcp://localhost:{0}/MonitorService", PortNumber))
 
                 m_ServiceHost = New ServiceHost(GetType(MonitorService), m_BaseAddress)
+                ' No security, as the console's client binding (frmEventViewer.GetMonitorsBinding) uses.
+                m_ServiceHost.AddServiceEndpoint(GetType(IMonitorService), New NetTcpBinding(SecurityMode.None), "")
 
                 m_ServiceHost.Open()
 
