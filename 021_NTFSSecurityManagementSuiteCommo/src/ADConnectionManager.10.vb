@@ -80,12 +80,12 @@ Partial Public Class ADConnectionManager
                 Exit Sub
             End If
 
-            Call UpdateConnectionStatus.OnProcessStatusUpdate("Collecting existing connection information...")
+            Call processupdater.OnProcessStatusUpdate("Collecting existing connection information...")
 
             ' If no row matches, no dialog opens, but the grid is still reloaded.
             NewRow = ForestConnectionTable.Select("[DC Name]=" & Quotes(strDCName))
             For Each trow As DataRow In NewRow
-                Call UpdateConnectionStatus.OnProcessStatusUpdate("Loading connection information...")
+                Call processupdater.OnProcessStatusUpdate("Loading connection information...")
                 objForestconnSelInfo.OperationMode = 1
                 ' A value of "1" in column 1 leaves DCName unset on the edit info.
                 If Not String.Equals(trow(1).ToString(), "1", StringComparison.InvariantCultureIgnoreCase) Then
@@ -161,7 +161,7 @@ Partial Public Class ADConnectionManager
                         ' back to the table.
                         If blnIsLocal Then
                             'we know that the domain is selected as Local. using invisibility mode, so make the connection once again here.
-                            MakeBindingInvisibleMode(strDomain, strDefaultClientLocation, ai, True, UpdateConnectionStatus.UpdaterUI)
+                            MakeBindingInvisibleMode(strDomain, strDefaultClientLocation, ai, True, processupdater.UpdaterUI)
                         ElseIf blnIsSavedApplet Then
                             'this means that the option is for using outside profile so get the list existing profiles and check with it.
                             Password = String.Empty
@@ -170,7 +170,7 @@ Partial Public Class ADConnectionManager
                             ' previous status.
                             If ProfileManagment.IsProfileExists(strDefaultClientLocation) Then
                                 Password = ProfileManagment.GetPasswordForProfile(strDefaultClientLocation)
-                                If MakeBindingInvisibleMode(strDomain, strDefaultClientLocation, Password, False, UpdateConnectionStatus.UpdaterUI) Then
+                                If MakeBindingInvisibleMode(strDomain, strDefaultClientLocation, Password, False, processupdater.UpdaterUI) Then
                                     ADConnectionManager.UpdateConnectionTable(strDomain, "Connected")
                                 End If
                             End If
@@ -254,7 +254,7 @@ Partial Public Class ADConnectionManager
 
                         If blnIsLocal Then
                             'we know that the domain is selected as Local. using invisibility mode, so make the connection once again here.
-                            MakeForestBindingInvisibleMode(strDomain, strDefaultClientLocation, ai, True, UpdateConnectionStatus.UpdaterUI)
+                            MakeForestBindingInvisibleMode(strDomain, strDefaultClientLocation, ai, True, processupdater.UpdaterUI)
                         ElseIf blnIsSavedApplet Then
                             'this means that the option is for using outside profile so get the list existing profiles and check with it.
                             Password = String.Empty
@@ -263,7 +263,7 @@ Partial Public Class ADConnectionManager
                                 ' A failed bind leaves the row's status unchanged. Text in the
                                 ' flag columns that CBool cannot convert ends the loop for the
                                 ' remaining rows.
-                                If MakeForestBindingInvisibleMode(strDomain, strDefaultClientLocation, Password, False, UpdateConnectionStatus.UpdaterUI) Then
+                                If MakeForestBindingInvisibleMode(strDomain, strDefaultClientLocation, Password, False, processupdater.UpdaterUI) Then
                                     ADConnectionManager.UpdateForestConnectionTable(strDomain, "Connected")
                                 End If
                             End If
@@ -360,10 +360,10 @@ Partial Public Class ADConnectionManager
         ' Forcing clears both tables first. That makes the HasData check below see an empty table
         ' and rebuild the domain list from the directory.
         If ABForced Then
-            If BackEndDatabase = EnumBackEndDatabase.MSAccess Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Zap("tblADDomains", CurrentPath("NTFSSAMain.lst", True), "")
                 Zap("tblADServers", CurrentPath("NTFSSAMain.lst", True), "")
-            ElseIf BackEndDatabase = EnumBackEndDatabase.MSSQL Then
+            ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ZapSQLTable("[" & GetSQLTablesName() & "MainDB" & "tblADDomains" & "]", GetSQLDBName(), "")
                 ZapSQLTable("[" & GetSQLTablesName() & "MainDB" & "tblADServers" & "]", GetSQLDBName(), "")
             End If
@@ -371,29 +371,29 @@ Partial Public Class ADConnectionManager
 
         ' strTableName stays empty for Access, so one query string serves both back ends. For SQL
         ' Server a prefix P gives the table name [PMainDBtblADDomains].
-        If BackEndDatabase = EnumBackEndDatabase.MSSQL Then
+        If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strTableName = GetSQLTablesName() & "MainDB"
         End If
-        If Not HasData("Select * from [" & strTableName & "tblADDomains]", IIf(BackEndDatabase = EnumBackEndDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) Then
+        If Not HasData("Select * from [" & strTableName & "tblADDomains]", IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) Then
             Call LoadADDomainList()
         End If
 
-        If BackEndDatabase = EnumBackEndDatabase.MSAccess Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             objConn = CreateObject("ADODB.Connection")
             objRs = CreateObject("ADODB.Recordset")
 
             blnIsOpen = OpenConnection(objConn, CurrentPath("NTFSSAMain.lst", True))
-        ElseIf BackEndDatabase = EnumBackEndDatabase.MSSQL Then
+        ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             blnIsOpen = OpenDBConnectionEx(objConn, GetSQLDBName())
         End If
 
         If blnIsOpen Then
 
-            If BackEndDatabase = EnumBackEndDatabase.MSAccess Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 blnFound = OpenRecordSet(objRs, "Select distinct * from tblADDomains", objConn, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient)
-            ElseIf BackEndDatabase = EnumBackEndDatabase.MSSQL Then
+            ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnFound = OpenRecordsetEx(objConn, objRs, "Select distinct * from [" & strTableName & "tblADDomains]")
             End If
 
@@ -414,14 +414,14 @@ Partial Public Class ADConnectionManager
         End If
 
 Finished:
-        If BackEndDatabase = EnumBackEndDatabase.MSAccess Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(objRs, True)
         Else
             CloseRecordsetEx(objRs)
         End If
 
 
-        If BackEndDatabase = EnumBackEndDatabase.MSAccess Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(objConn)
         Else
             CloseDBConnectionEx(objConn)
@@ -493,7 +493,7 @@ Handle:
                     strComputer = strDefaultDC
 
                     If Not String.IsNullOrEmpty(strComputer) Then
-                        bln = Not (InSQMZ("\\" & strComputer, 0, True) = 0)
+                        bln = Not (WNetCancelConnection2("\\" & strComputer, 0, True) = 0)
                     End If
 
                 End If
@@ -568,7 +568,7 @@ Handle:
 
         Try
             'This is to show the status which is done for IVMODE.
-            UpdateConnectionStatus.StartProcess(Nothing, "IVMODE", Nothing)
+            processupdater.StartProcess(Nothing, "IVMODE", Nothing)
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "ShowStatusForExistingBindings")
@@ -580,7 +580,7 @@ Handle:
 
         Try
             'This is to show the status of domain enumeration
-            UpdateConnectionStatus.StartProcess(Nothing, "DOMENUM", Nothing)
+            processupdater.StartProcess(Nothing, "DOMENUM", Nothing)
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "ShowStatusForDomainEnumeration")
@@ -593,12 +593,12 @@ Handle:
         Try
 
             'here update the UI
-            Call UpdateConnectionStatus.OnProcessStatusUpdate("Initializing domain enumeration....")
+            Call processupdater.OnProcessStatusUpdate("Initializing domain enumeration....")
 
             Call LoadADDomainList()
 
             'here update the UI
-            Call UpdateConnectionStatus.OnProcessStatusUpdate("Finishing domain enumeration....")
+            Call processupdater.OnProcessStatusUpdate("Finishing domain enumeration....")
 
 
             Exit Sub
@@ -628,21 +628,21 @@ Handle:
 
         Try
 
-            If BackEndDatabase = EnumBackEndDatabase.MSAccess Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConn = CreateObject("ADODB.Connection")
                 objRs = CreateObject("ADODB.Recordset")
                 blnOpen = OpenConnection(objConn, CurrentPath("NTFSSAMain.lst", True))
-            ElseIf BackEndDatabase = EnumBackEndDatabase.MSSQL Then
+            ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnOpen = OpenDBConnectionEx(objConn, GetSQLDBName())
             End If
 
             If blnOpen Then
 
-                If BackEndDatabase = EnumBackEndDatabase.MSAccess Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' The condition 1=2 returns no rows. The recordset is opened only to carry the
                     ' table's columns for AddNew.
                     blnFound = OpenRecordSet(objRs, "select * from [" & "tblADDomains" & "]" & " where 1=2", objConn, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic, CursorLocationEnum.adUseClient)
-                ElseIf BackEndDatabase = EnumBackEndDatabase.MSSQL Then
+                ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     blnFound = OpenRecordsetEx(objConn, objRs, "select * from [" & GetSQLTablesName() & "MainDB" & "tblADDomains" & "]" & " where 1=2")
                 End If
 
@@ -659,7 +659,7 @@ Handle:
                         strDomain = String.Empty
                         strDomain = GetNetBiosDomainName(domain.Name.ToString(), String.Empty, String.Empty, String.Empty, Nothing)
 
-                        If BackEndDatabase = EnumBackEndDatabase.MSAccess Then
+                        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             strSQL = "Select * from [tblADDomains] where [Domain Name]=" & Quotes(strDomain)
                         Else
                             strSQL = "Select * from [" & GetSQLTablesName() & "MainDB" & "tblADDomains" & "]" & " where [Domain Name]=" & Quotes(strDomain)
@@ -668,7 +668,7 @@ Handle:
                         ' A domain is added only if its NetBIOS name was resolved and is not
                         ' already in the table. Each check is a separate query against the
                         ' database.
-                        If Not HasData(strSQL, IIf(BackEndDatabase = EnumBackEndDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) AndAlso Not String.IsNullOrEmpty(strDomain) Then
+                        If Not HasData(strSQL, IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) AndAlso Not String.IsNullOrEmpty(strDomain) Then
 
                             Call objRs.Addnew()
                             objRs("Domain Name") = strDomain
@@ -684,7 +684,7 @@ Handle:
 
                 End If
 
-                If BackEndDatabase = EnumBackEndDatabase.MSAccess Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(objRs, True)
                 Else
                     CloseRecordsetEx(objRs)
@@ -693,7 +693,7 @@ Handle:
 
             End If
 
-            If BackEndDatabase = EnumBackEndDatabase.MSAccess Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objConn)
             Else
                 CloseDBConnectionEx(objConn)

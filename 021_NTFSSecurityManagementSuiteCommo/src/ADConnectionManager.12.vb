@@ -91,7 +91,7 @@ Partial Public Class ADConnectionManager
                     Dim strComputerName As String = String.Empty
                     strComputerName = strDomainControllerName
                     If Not String.IsNullOrEmpty(strComputerName) Then
-                        blnReturn = InSQMZ("\\" & strComputerName, 0, True)
+                        blnReturn = WNetCancelConnection2("\\" & strComputerName, 0, True)
                     End If
                 End If
             Else
@@ -126,17 +126,17 @@ Partial Public Class ADConnectionManager
         GetADDomainsEXWithSeperator = True
         ' A forced refresh empties the cached domain and server tables before they are reloaded.
         If ABForced Then
-            If BackEndDatabase = BackEndDatabases.Access Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Zap("tblADDomains", CurrentPath("NTFSSAMain.lst", True), "")
                 Zap("tblADServers", CurrentPath("NTFSSAMain.lst", True), "")
-            ElseIf BackEndDatabase = BackEndDatabases.SQLServer Then
+            ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ZapSQLTable("[" & GetSQLTablesName() & "MainDBtblADDomains]", GetSQLDBName, "")
                 ZapSQLTable("[" & GetSQLTablesName() & "MainDBtblADServers]", GetSQLDBName, "")
             End If
         End If
 
         Dim strMultiUserTbllPrfix As String = String.Empty
-        If BackEndDatabase = BackEndDatabases.SQLServer Then
+        If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ' The prefix is only non-empty for SQL Server, and it selects this machine's copy of
             ' the tables.
             strMultiUserTbllPrfix = GetSQLTablesName() & "MainDB"
@@ -145,17 +145,17 @@ Partial Public Class ADConnectionManager
         ''loading AD Domain list into Temp table
         LoadADDomainList()
 
-        If BackEndDatabase = 0 Then 'BackEndDatabases.Access = 0
+        If BackEndDatabase = 0 Then 'mGlob.backendDatabase.MSAccess = 0
             Connection = CreateObject("ADODB.Connection")
             Recordset = CreateObject("ADODB.Recordset")
             Ret = OpenConnection(Connection, CurrentPath("NTFSSAMain.lst", True))
-        ElseIf BackEndDatabase = 1 Then 'BackEndDatabases.SQLServer = 1
+        ElseIf BackEndDatabase = 1 Then 'mGlob.backendDatabase.SQLServer = 1
             Ret = OpenDBConnectionEx(Connection, GetSQLDBName())
         End If
         If Ret Then
-            If BackEndDatabase = 0 Then 'BackEndDatabases.Access = 0
+            If BackEndDatabase = 0 Then 'mGlob.backendDatabase.MSAccess = 0
                 LRet = OpenRecordSet(Recordset, "Select distinct * from tblADDomains", Connection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
-            ElseIf BackEndDatabase = 1 Then 'BackEndDatabases.SQLServer = 1
+            ElseIf BackEndDatabase = 1 Then 'mGlob.backendDatabase.SQLServer = 1
                 LRet = OpenRecordsetEx(Connection, Recordset, "Select distinct * from [" & strMultiUserTbllPrfix & "tblADDomains]")
             End If
 
@@ -206,12 +206,12 @@ Partial Public Class ADConnectionManager
             End If
         End If
 L0:
-        If BackEndDatabase = 0 Then 'BackEndDatabases.Access = 0
+        If BackEndDatabase = 0 Then 'mGlob.backendDatabase.MSAccess = 0
             CloseRecordset(Recordset, True)
         Else
             CloseRecordsetEx(Recordset)
         End If
-        If BackEndDatabase = 0 Then 'BackEndDatabases.Access = 0
+        If BackEndDatabase = 0 Then 'mGlob.backendDatabase.MSAccess = 0
             CloseConnection(Connection)
         Else
             CloseDBConnectionEx(Connection)
@@ -244,7 +244,7 @@ L1:     WriteToLog(Err.Number, Err.Description, "mGlob", "GetDomainex")
     Public Shared Function GetSQLTablesName() As String
         Dim strTemp As String = String.Empty
         Try
-            If BackEndDatabase = BackEndDatabases.SQLServer AndAlso SQLDatabaseCreation = mGlob.SQLDatabaseCreation.SingleDB Then
+            If BackEndDatabase = mGlob.backendDatabase.SQLServer AndAlso SQLDatabaseCreation = mGlob.SQLDatabaseCreation.SingleDB Then
                 strTemp = My.Computer.Name
             End If
         Catch ex As Exception
@@ -260,7 +260,7 @@ L1:     WriteToLog(Err.Number, Err.Description, "mGlob", "GetDomainex")
     Public Shared Function GetSQLDBName() As String
         Dim strReturnString As String = String.Empty
         Try
-            If BackEndDatabase = BackEndDatabases.SQLServer Then
+            If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 strReturnString = DBNameforSQL 'sqlserver
                 NTFS_AUDITOR = strReturnString
                 If SQLDatabaseCreation = mGlob.SQLDatabaseCreation.SingleDB Then 'SingleDB

@@ -33,10 +33,10 @@ Partial Public Class ADConnectionManager
         ' GetADComputersInDomain then fail, and the directory is queried again.
         If ABForced = True Then
 
-            If BackEndDatabase = EnumBackEndDatabase.Access2000 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Zap("tblADDomains", CurrentPath("NTFSSAMain.lst", True), "")
                 Zap("tblADServers", CurrentPath("NTFSSAMain.lst", True), "")
-            ElseIf BackEndDatabase = EnumBackEndDatabase.MicrosoftSQLServer Then
+            ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ZapSQLTable("[" & GetSQLTablesName() & "MainDBtblADDomains]", GetSQLDBName(), "")
                 ZapSQLTable("[" & GetSQLTablesName() & "MainDBtblADServers]", GetSQLDBName(), "")
             End If
@@ -47,7 +47,7 @@ Partial Public Class ADConnectionManager
         ' With prefix "NTFS_", the SQL Server name is [NTFS_MainDBtblADServers].
         Dim strSQLTables As Object = String.Empty
 
-        If BackEndDatabase = EnumBackEndDatabase.MicrosoftSQLServer Then
+        If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strSQLTables = "MainDB"
         End If
 
@@ -55,19 +55,19 @@ Partial Public Class ADConnectionManager
         ' the table as this call leaves it.
         LoadADDomainList()
 
-        If BackEndDatabase = EnumBackEndDatabase.Access2000 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             cnADOX = CreateObject("ADODB.Connection")
             rsADOX = CreateObject("ADODB.Recordset")
 
             vReturn = OpenConnection(cnADOX, CurrentPath("NTFSSAMain.lst", True))
-        ElseIf BackEndDatabase = EnumBackEndDatabase.MicrosoftSQLServer Then
+        ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             vReturn = OpenDBConnectionEx(cnADOX, GetSQLDBName())
         End If
 
         If vReturn = True Then
-            If BackEndDatabase = EnumBackEndDatabase.Access2000 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 vRes = OpenRecordSet(rsADOX, "Select distinct * from tblADDomains", cnADOX, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient)
-            ElseIf BackEndDatabase = EnumBackEndDatabase.MicrosoftSQLServer Then
+            ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 vRes = OpenRecordsetEx(cnADOX, rsADOX, "Select distinct * from [" & GetSQLTablesName() & strSQLTables & "tblADDomains]")
             End If
 
@@ -116,13 +116,13 @@ Exit_Function:
         ' This is reached on the normal path and, through Resume, after an error, so the recordset
         ' and connection are closed either way. Any backend other than Access uses the SQL Server
         ' close helpers.
-        If BackEndDatabase = EnumBackEndDatabase.Access2000 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Call CloseRecordset(rsADOX, True)
         Else
             Call CloseRecordsetEx(rsADOX)
         End If
 
-        If BackEndDatabase = EnumBackEndDatabase.Access2000 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Call CloseConnection(cnADOX)
         Else
             Call CloseDBConnectionEx(cnADOX)
@@ -161,12 +161,12 @@ Err_Handler:
             ' the function still returns True.
             GetADComputersInDomain = True
 
-            OnProcessStatusUpdate("Enumerating servers....")
-            OnProcessStatusUpdate("Enumerating servers in domain" & Space(1) & strDomainName)
+            processupdater.OnProcessStatusUpdate("Enumerating servers....")
+            processupdater.OnProcessStatusUpdate("Enumerating servers in domain" & Space(1) & strDomainName)
 
             Dim strSQLTables As Object = String.Empty
 
-            If BackEndDatabase = EnumBackEndDatabase.MicrosoftSQLServer Then
+            If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 strSQLTables = "MainDB"
             End If
 
@@ -175,7 +175,7 @@ Err_Handler:
                 ' domain. Once a list is saved, later calls reuse it until GetADDomainsEX runs
                 ' with ABForced. Doubling quotes keeps the name a single SQL literal, so O'Neil
                 ' becomes O''Neil.
-                If HasData("Select * from [" & GetSQLTablesName() & strSQLTables & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'" & " AND [Server Type] = 'DC'", IIf(BackEndDatabase = EnumBackEndDatabase.Access2000, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) = False Then
+                If HasData("Select * from [" & GetSQLTablesName() & strSQLTables & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'" & " AND [Server Type] = 'DC'", IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) = False Then
                     Dim serverList = EnumerateDCComputersTreeNode(strDomainName, UserName, Password, LocalBinding)
                     ' Cancellation is checked after enumeration so that a cut-short list is never
                     ' cached. With no rows saved, the next call enumerates again.
@@ -186,7 +186,7 @@ Err_Handler:
             End If
 
             If IsADServers = True Then
-                If HasData("Select * from [" & GetSQLTablesName() & strSQLTables & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'" & " AND [Server Type] = 'Server'", IIf(BackEndDatabase = EnumBackEndDatabase.Access2000, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) = False Then
+                If HasData("Select * from [" & GetSQLTablesName() & strSQLTables & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'" & " AND [Server Type] = 'Server'", IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) = False Then
                     Dim serverList = EnumerateServerComputersTreeNode(strDomainName, UserName, Password, LocalBinding)
                     If isCancelled = False Then
                         SaveADComputerListToDB(strDomainName, serverList)
@@ -195,7 +195,7 @@ Err_Handler:
             End If
 
             If IsADWorkstations = True Then
-                If HasData("Select * from [" & GetSQLTablesName() & strSQLTables & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'" & " AND [Server Type] = 'Workstation'", IIf(BackEndDatabase = EnumBackEndDatabase.Access2000, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) = False Then
+                If HasData("Select * from [" & GetSQLTablesName() & strSQLTables & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'" & " AND [Server Type] = 'Workstation'", IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) = False Then
                     Dim serverList = EnumerateWorkstationComputersTreeNode(strDomainName, UserName, Password, LocalBinding)
                     If isCancelled = False Then
                         SaveADComputerListToDB(strDomainName, serverList)
@@ -203,7 +203,7 @@ Err_Handler:
                 End If
             End If
 
-            OnProcessStatusUpdate("Loading computers...")
+            processupdater.OnProcessStatusUpdate("Loading computers...")
 
         Catch ex As Exception
             ' In a Catch block, VB fills Err from the caught exception, so Err.Number and
@@ -230,11 +230,11 @@ Err_Handler:
 
         Try
 
-            OnProcessStatusUpdate("Binding to domain:" & Space(1) & strDomainName)
+            processupdater.OnProcessStatusUpdate("Binding to domain:" & Space(1) & strDomainName)
 
             sPDCName = GetPDCName(strDomainName, False)
 
-            If BackEndDatabase = EnumBackEndDatabase.MicrosoftSQLServer Then
+            If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 strSQLTables = "MainDB"
             End If
 
@@ -254,7 +254,7 @@ Err_Handler:
                             sPDCName = sPDCName.Replace("\\", "").Trim
                         End If
                         Try
-                            If IsADDomainControllers = True And HasData("Select * from [" & GetSQLTablesName() & strSQLTables & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'" & " AND [Server Type] = 'DC'", IIf(BackEndDatabase = EnumBackEndDatabase.Access2000, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) = False Then
+                            If IsADDomainControllers = True And HasData("Select * from [" & GetSQLTablesName() & strSQLTables & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'" & " AND [Server Type] = 'DC'", IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) = False Then
                                 ' The filter uses the LDAP bitwise-AND matching rule on
                                 ' userAccountControl, and 8192 is bit 0x2000, which is set on
                                 ' domain controller accounts. The workstation and server filters
@@ -263,11 +263,11 @@ Err_Handler:
                                 oComputers = FindObjectsFromAD(sPDCName, UserName, Password, "(&(objectCategory=computer)(userAccountControl:1.2.840.113556.1.4.803:=8192))") 'domain controllers
                             End If
 
-                            If IsADWorkstations = True And HasData("Select * from [" & GetSQLTablesName() & strSQLTables & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'" & " AND [Server Type] = 'Workstation'", IIf(BackEndDatabase = EnumBackEndDatabase.Access2000, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) = False Then
+                            If IsADWorkstations = True And HasData("Select * from [" & GetSQLTablesName() & strSQLTables & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'" & " AND [Server Type] = 'Workstation'", IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) = False Then
                                 sWorkstations = FindObjectsFromAD(sPDCName, UserName, Password, "(&(objectCategory=computer)(!(operatingSystem=*server*))(!(userAccountControl:1.2.840.113556.1.4.803:=8192)))") 'domain computers
                             End If
 
-                            If IsADServers = True And HasData("Select * from [" & GetSQLTablesName() & strSQLTables & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'" & " AND [Server Type] = 'Server'", IIf(BackEndDatabase = EnumBackEndDatabase.Access2000, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) = False Then
+                            If IsADServers = True And HasData("Select * from [" & GetSQLTablesName() & strSQLTables & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'" & " AND [Server Type] = 'Server'", IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) = False Then
                                 sServer = FindObjectsFromAD(sPDCName, UserName, Password, "(&(objectCategory=computer)(operatingSystem=*server*)(!(userAccountControl:1.2.840.113556.1.4.803:=8192)))") 'domain Servers
                             End If
 
@@ -285,15 +285,15 @@ Err_Handler:
                     End If
 
                     Try
-                        If IsADDomainControllers = True And HasData("Select * from [" & GetSQLTablesName() & strSQLTables & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'" & " AND [Server Type] = 'DC'", IIf(BackEndDatabase = EnumBackEndDatabase.Access2000, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) = False Then
+                        If IsADDomainControllers = True And HasData("Select * from [" & GetSQLTablesName() & strSQLTables & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'" & " AND [Server Type] = 'DC'", IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) = False Then
                             oComputers = FindObjectsFromAD(sPDCName, "", "", "(&(objectCategory=computer)(userAccountControl:1.2.840.113556.1.4.803:=8192))") 'domain controllers
                         End If
 
-                        If IsADWorkstations = True And HasData("Select * from [" & GetSQLTablesName() & strSQLTables & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'" & " AND [Server Type] = 'Workstation'", IIf(BackEndDatabase = EnumBackEndDatabase.Access2000, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) = False Then
+                        If IsADWorkstations = True And HasData("Select * from [" & GetSQLTablesName() & strSQLTables & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'" & " AND [Server Type] = 'Workstation'", IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) = False Then
                             sWorkstations = FindObjectsFromAD(sPDCName, "", "", "(&(objectCategory=computer)(!(operatingSystem=*server*))(!(userAccountControl:1.2.840.113556.1.4.803:=8192)))") 'domain computers
                         End If
 
-                        If IsADServers = True And HasData("Select * from [" & GetSQLTablesName() & strSQLTables & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'" & " AND [Server Type] = 'Server'", IIf(BackEndDatabase = EnumBackEndDatabase.Access2000, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) = False Then
+                        If IsADServers = True And HasData("Select * from [" & GetSQLTablesName() & strSQLTables & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'" & " AND [Server Type] = 'Server'", IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) = False Then
                             sServer = FindObjectsFromAD(sPDCName, "", "", "(&(objectCategory=computer)(operatingSystem=*server*)(!(userAccountControl:1.2.840.113556.1.4.803:=8192)))") 'domain Servers
                         End If
 
@@ -402,7 +402,7 @@ Err_Handler:
 
         Try
 
-            OnProcessStatusUpdate("Binding to domain:" & Space(1) & strDomainName)
+            processupdater.OnProcessStatusUpdate("Binding to domain:" & Space(1) & strDomainName)
 
             sPDCName = GetPDCName(strDomainName, False)
 

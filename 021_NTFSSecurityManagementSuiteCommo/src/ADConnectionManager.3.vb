@@ -13,7 +13,7 @@ Partial Public Class ADConnectionManager
         Dim strADComputers As String() = Nothing
         Dim strComputerListFromFolder As String() = Nothing
         Try
-            OnProcessStatusUpdate("Binding to domain:" & Space(1) & strDomainName)
+            processupdater.OnProcessStatusUpdate("Binding to domain:" & Space(1) & strDomainName)
             strPDCName = mGlob.GetPDCName(strDomainName, False)
             ' Cancellation is checked only here, after the PDC lookup. A cancel during the ping
             ' loop is not seen here, but the caller checks isCancelled again before saving, so a
@@ -104,7 +104,7 @@ Partial Public Class ADConnectionManager
         Dim strADComputers As String() = Nothing
         Dim strComputerListFromFolder As String() = Nothing
         Try
-            OnProcessStatusUpdate("Binding to domain:" & Space(1) & strDomainName)
+            processupdater.OnProcessStatusUpdate("Binding to domain:" & Space(1) & strDomainName)
 
             strPDCName = mGlob.GetPDCName(strDomainName, False)
             If isCancelled = True Then
@@ -389,7 +389,7 @@ Partial Public Class ADConnectionManager
                     ' duplicates by saving a type only when the table has no rows yet for that
                     ' domain and type.
                     For Each strKey In dcComputerItems.Keys
-                        OnProcessStatusUpdate("Loading computers...")
+                        processupdater.OnProcessStatusUpdate("Loading computers...")
                         strComputerType = String.Empty
                         dcComputerItems.TryGetValue(strKey, strComputerType)
 
@@ -507,9 +507,9 @@ Partial Public Class ADConnectionManager
             strDomainName = AStr_DomainName
         End If
 
-        OnProcessStatusUpdate("Enumerating servers....")
+        processupdater.OnProcessStatusUpdate("Enumerating servers....")
 
-        OnProcessStatusUpdate("Enumerating servers in" & Space(1) & strDomainName)
+        processupdater.OnProcessStatusUpdate("Enumerating servers in" & Space(1) & strDomainName)
 
         Dim HasData As Object = String.Empty
 

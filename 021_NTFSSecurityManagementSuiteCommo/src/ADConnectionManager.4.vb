@@ -343,7 +343,7 @@ Partial Public Class ADConnectionManager
                         Dim RetCode As Integer
 
                         ''Deleting all the Current Connection To the File Server.
-                        RetCode = InSQMZ(servername, 0, True)
+                        RetCode = WNetCancelConnection2(servername, 0, True)
                         ''Checking the Success of Deletion
                         blnIsValid = If(RetCode = 0, False, True)
                     End If
@@ -605,7 +605,7 @@ Partial Public Class ADConnectionManager
                 If blnIsLogonContext = True Then
                     ' A successful silent binding sets blnResult to False, so the dialog is not
                     ' shown.
-                    If MakeBindingInvisibleMode(strDomainName, ServerEnumUserName, ServerEnumPassword, True, ApplicationMode.UpdaterUI) = True Then
+                    If MakeBindingInvisibleMode(strDomainName, ServerEnumUserName, ServerEnumPassword, True, processupdater.UpdaterUI) = True Then
                         blnResult = False
                     Else
                     End If
@@ -615,7 +615,7 @@ Partial Public Class ADConnectionManager
                     ' exists for the user name.
                     If ProfileManagment.IsProfileExists(ServerEnumUserName) = True Then
                         ServerEnumPassword = ProfileManagment.GetPasswordForProfile(ServerEnumUserName)
-                        If MakeBindingInvisibleMode(strDomainName, ServerEnumUserName, ServerEnumPassword, False, ApplicationMode.UpdaterUI) = True Then
+                        If MakeBindingInvisibleMode(strDomainName, ServerEnumUserName, ServerEnumPassword, False, processupdater.UpdaterUI) = True Then
                             UpdateConnectionTable(strDomainName, "Connected")
                             blnResult = False
                         Else

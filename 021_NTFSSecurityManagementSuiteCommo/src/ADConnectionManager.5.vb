@@ -91,7 +91,7 @@ Partial Public Class ADConnectionManager
 
             ' Only the wording of the confirmation depends on whether this service is installed
             ' locally. Both branches remove the same rows.
-            blnServerServiceInstalled = ServiceController.GetServices(Environment.MachineName).Any(Function(sc) sc.ServiceName = ProductServiceName)
+            blnServerServiceInstalled = ServiceController.GetServices(Environment.MachineName).Any(Function(sc) sc.ServiceName = SERVICE_EVENT_LISTENER_NAME)
 
             If blnServerServiceInstalled Then
                 strMsg = String.Format("Deleting the domain/server '{0}' will also remove the corresponding alert settings configured for this domain/server. Do you want to continue?", DomainName)
@@ -133,7 +133,7 @@ Partial Public Class ADConnectionManager
         Try
             dlgNewConnection = New frmEnumeration
             dlgNewConnection.Text = "Add domain or server"
-            dlgNewConnection.OperationMode = EnumerationMode.AddDomain
+            dlgNewConnection.OperationMode = frmEnumeration.Mode.Create
             ' The grid is reloaded only when the dialog closes with OK.
             If dlgNewConnection.ShowDialog() = DialogResult.OK Then
                 LoadExistingConnection(dgGrid)
@@ -154,8 +154,8 @@ Partial Public Class ADConnectionManager
         Try
             blnfromProfile = False
 
-            OnProcessStatusUpdate("Connecting...")
-            OnProcessStatusUpdate("Initializing connection....")
+            processupdater.OnProcessStatusUpdate("Connecting...")
+            processupdater.OnProcessStatusUpdate("Initializing connection....")
             ' Shared credentials are cleared first, so a failed attempt never leaves the previous
             ' domain's user and password in place.
             ServerEnumUserName = String.Empty
@@ -178,8 +178,8 @@ Partial Public Class ADConnectionManager
 
                     ' Connect to the server with the user name and password of the profile
 
-                    If MakeBinding(strDoaminName, strUserName, strEntryPassword, blnfromProfile, UpdaterUI, Nothing, False) Then
-                        OnProcessStatusUpdate("Binding to domain:" & Space(1) & strDoaminName)
+                    If MakeBinding(strDoaminName, strUserName, strEntryPassword, blnfromProfile, processupdater.UpdaterUI, Nothing, False) Then
+                        processupdater.OnProcessStatusUpdate("Binding to domain:" & Space(1) & strDoaminName)
                         dgConnectEntries.SelectedRows.Item(0).Cells("ConnectionStatus").Value = "Connected"
                         dgConnectEntries.SelectedRows.Item(0).Cells("ConnectionStatus").Style.BackColor = Color.Green
                         ' Store the credtentials to the module level variables.
@@ -192,7 +192,7 @@ Partial Public Class ADConnectionManager
                         ' global table. Later these credentials will be used for 
                         ' 1. enumerating servers for the given domain
                         ' 2. Generating reports
-                        OnProcessStatusUpdate("Updating connection information....")
+                        processupdater.OnProcessStatusUpdate("Updating connection information....")
                         UpdateConnectionTable(strDoaminName, "Connected")
                         blnConnected = True
                     Else
@@ -244,7 +244,7 @@ Partial Public Class ADConnectionManager
                             dlgPassword = New frmPasswordConnect(strDoaminName, strUserName)
                             ' On Cancel the password stays empty, so no connection is attempted
                             ' below.
-                            If dlgPassword.ShowDialog(UpdaterUI) = DialogResult.OK Then
+                            If dlgPassword.ShowDialog(processupdater.UpdaterUI) = DialogResult.OK Then
                                 ServerEnumUserName = strUserName
                                 ' Leading and trailing spaces typed in the password are dropped.
                                 ServerEnumPassword = dlgPassword.txtPassword.Text.Trim
@@ -259,10 +259,10 @@ Partial Public Class ADConnectionManager
                         If Not String.IsNullOrEmpty(ServerEnumUserName) AndAlso
                                             Not String.IsNullOrEmpty(ServerEnumPassword) Then ' Only if password was entered through the password dialog or available in the temp profile table
                             ' Connect to the server
-                            ConnectToServer(strDoaminName, blnfromProfile, UpdaterUI, dgConnectEntries)
+                            ConnectToServer(strDoaminName, blnfromProfile, processupdater.UpdaterUI, dgConnectEntries)
                         End If
                     Else
-                        ConnectToServer(strDoaminName, blnfromProfile, UpdaterUI, dgConnectEntries)
+                        ConnectToServer(strDoaminName, blnfromProfile, processupdater.UpdaterUI, dgConnectEntries)
                     End If
                 End If
             End If
@@ -287,7 +287,7 @@ Partial Public Class ADConnectionManager
             ' On SQL the table name carries the GetSQLTablesName() prefix plus "MainDB". A prefix
             ' "X_" gives [X_MainDBtblADServers]. On Access the bare [tblADServers] is used. In the
             ' query, single quotes in the domain name are doubled so they stay inside the literal.
-            If BackEndDatabase = conSQLDatabase Then ' This fix is for MSA-694
+            If BackEndDatabase = mGlob.backendDatabase.SQLServer Then ' This fix is for MSA-694
                 strSummaryDB = GetSQLTablesName() & "MainDB"
             End If
 
@@ -309,7 +309,7 @@ Partial Public Class ADConnectionManager
                     End If
                 Else
                     ' Clear the entries for the current domain from the tblADServers table
-                    If BackEndDatabase <> conSQLDatabase Then
+                    If BackEndDatabase <> mGlob.backendDatabase.SQLServer Then
                         ' When binding fails, the rows stored for the domain are removed, so a
                         ' later call sees no data and enumerates again.
                         Zap("tblADServers", strDatabaseName, "[Domain Name]=" & Quotes(strDomainName))
@@ -341,21 +341,21 @@ Partial Public Class ADConnectionManager
             SummaryRsOpened = False
 
             'Make connection with the Database
-            If BackEndDatabase = conAccessDatabase Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objDBConnection = CreateObject("ADODB.Connection")
                 objRs = CreateObject("ADODB.Recordset")
                 blnSummaryDBConnected = OpenConnection(objDBConnection, strDatabaseName)
-            ElseIf BackEndDatabase = conSQLDatabase Then
+            ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnSummaryDBConnected = OpenDBConnectionEx(objDBConnection, strDatabaseName)
             End If
 
             If blnSummaryDBConnected Then
-                If BackEndDatabase = conAccessDatabase Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' The "where 1=2" condition opens an empty recordset that has the table's
                     ' columns. It is used only for AddNew.
                     SummaryRsOpened = OpenRecordSet(objRs, "Select * from [tblADServers] where 1=2", objDBConnection, CursorTypeEnum.adOpenForwardOnly,
                                                     LockTypeEnum.adLockOptimistic, CursorLocationEnum.adUseClient)
-                ElseIf BackEndDatabase = conSQLDatabase Then
+                ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     SummaryRsOpened = OpenRecordsetEx(objDBConnection, objRs, "Select * from [" & GetSQLTablesName() & "MainDBtblADServers] where 1=2")
                 End If
 
@@ -377,7 +377,7 @@ Partial Public Class ADConnectionManager
                     Next ' strhostname
                 End If
 
-                If BackEndDatabase = conAccessDatabase Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(objRs, True)
                 Else
                     CloseRecordsetEx(objRs)
@@ -386,7 +386,7 @@ Partial Public Class ADConnectionManager
 
             ' The connection is closed whether or not it opened. The Finally block only drops the
             ' references.
-            If BackEndDatabase = conAccessDatabase Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objDBConnection)
             Else
                 CloseDBConnectionEx(objDBConnection)
@@ -421,17 +421,17 @@ Partial Public Class ADConnectionManager
             blnIsRecordsetOpened = False
             strSummaryDB = String.Empty
 
-            OnProcessStatusUpdate("Enumerating servers...")
+            processupdater.OnProcessStatusUpdate("Enumerating servers...")
 
-            OnProcessStatusUpdate("Enumerating servers for:" & Space(1) & strDomainName)
+            processupdater.OnProcessStatusUpdate("Enumerating servers for:" & Space(1) & strDomainName)
 
-            If BackEndDatabase = conSQLDatabase Then
+            If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' This fix is for MSA-694
                 strSummaryDB = GetSQLTablesName() & "MainDB"
             End If
 
             ' Here need to check for the connection before enumeration
-            If GetBindingOptions(strDomainName, blnLocalBinding, UpdaterUI, True) Then
+            If GetBindingOptions(strDomainName, blnLocalBinding, processupdater.UpdaterUI, True) Then
                 ' Here check if the servers enumerated in the current domain
                 ' Enumerate the details only if AD Objects is configured else not
                 If IsADDomainControllers Then
@@ -440,7 +440,7 @@ Partial Public Class ADConnectionManager
                     ' the list file from CurrentPath, and SQL reads GetSQLDBName().
                     If Not HasData("Select * from [" & strSummaryDB & "tblADServers] where [Domain Name]=" & "'" & Replace(strDomainName, "'", "''") & "'" &
                                        " AND [Server Type] = 'DC'",
-                                        IIf(BackEndDatabase = conAccessDatabase, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) Then
+                                        IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) Then
                         ' Enumerate the servers/workstations in the given domain
                         dcComputerItems = EnumerateDCComputersTreeNode(strDomainName, ServerEnumUserName, ServerEnumPassword, LocalBinding)
 
@@ -461,7 +461,7 @@ Partial Public Class ADConnectionManager
                 If IsADServers Then
                     If Not HasData("Select * from [" & strSummaryDB & "tblADServers] where [Domain Name]=" & "'" & Replace(strDomainName, "'", "''") & "'" &
                                        " AND [Server Type] = 'Server'",
-                                        IIf(BackEndDatabase = conAccessDatabase, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) Then
+                                        IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) Then
                         ' Enumerate the servers/workstations in the given domain
                         dcComputerItems = EnumerateServerComputersTreeNode(strDomainName, ServerEnumUserName, ServerEnumPassword, LocalBinding)
 
@@ -476,7 +476,7 @@ Partial Public Class ADConnectionManager
                 If IsADWorkstations Then
                     If Not HasData("Select * from [" & strSummaryDB & "tblADServers] where [Domain Name]=" & "'" & Replace(strDomainName, "'", "''") & "'" &
                                        " AND [Server Type] = 'Workstation'",
-                                        IIf(BackEndDatabase = conAccessDatabase, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) Then
+                                        IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) Then
                         ' Enumerate the servers/workstations in the given domain
                         dcComputerItems = EnumerateWorkstationComputersTreeNode(strDomainName, ServerEnumUserName, ServerEnumPassword, LocalBinding)
 
@@ -494,30 +494,30 @@ Partial Public Class ADConnectionManager
                 ' rows. Where() narrows the query further.
                 If dcComputerItems.Count = 0 Then
                     ' Gets the Enumerated servers from the table for the given domain
-                    If BackEndDatabase = conAccessDatabase Then
+                    If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         objDBConnection = CreateObject("ADODB.Connection")
                         objRs = CreateObject("ADODB.Recordset")
                         blnIsDBConnected = OpenConnection(objDBConnection, CurrentPath("NTFSSAMain.lst", True))
-                    ElseIf BackEndDatabase = conSQLDatabase Then
+                    ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         blnIsDBConnected = OpenDBConnectionEx(objDBConnection, GetSQLDBName())
                     End If
 
 
                     If blnIsDBConnected Then
-                        If BackEndDatabase = conAccessDatabase Then
+                        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                             blnIsRecordsetOpened = OpenRecordSet(objRs,
                                                         "Select * from tblADServers" & " where [Domain Name]='" &
                                                         Replace(strDomainName, "'", "''") & "'" & Where(), objDBConnection, CursorTypeEnum.adOpenForwardOnly,
                                                         LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient)
-                        ElseIf BackEndDatabase = conSQLDatabase Then
+                        ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                             blnIsRecordsetOpened = OpenRecordsetEx(objDBConnection, objRs, "Select * from [" & GetSQLTablesName() & "MainDBtblADServers]" & " where [Domain Name]='" &
                                                         Replace(strDomainName, "'", "''") & "'" & Where())
                         End If
 
                         If blnIsRecordsetOpened Then
                             Do While Not objRs.EOF
-                                OnProcessStatusUpdate("Enumerating servers for:" & Space(1) & strDomainName)
+                                processupdater.OnProcessStatusUpdate("Enumerating servers for:" & Space(1) & strDomainName)
 
                                 ' A repeated host name makes Add throw, so control jumps to the
                                 ' Catch and the assignments to ao and dctServerItems are skipped.
@@ -528,14 +528,14 @@ Partial Public Class ADConnectionManager
                             Loop
                         End If
 
-                        If BackEndDatabase = conAccessDatabase Then
+                        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             CloseRecordset(objRs, True)
                         Else
                             CloseRecordsetEx(objRs)
                         End If
                     End If
 
-                    If BackEndDatabase = conAccessDatabase Then
+                    If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseConnection(objDBConnection)
                     Else
                         CloseDBConnectionEx(objDBConnection)
@@ -544,11 +544,11 @@ Partial Public Class ADConnectionManager
 
             Else
                 ' Clear the entries for the current domain from the tblADServers table
-                If BackEndDatabase = conAccessDatabase Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' A failed bind removes the domain's stored rows. The empty dictionary is
                     ' still assigned below.
                     Zap("tblADServers", CurrentPath("NTFSSAMain.lst", True), "[Domain Name]=" & Quotes(strDomainName))
-                ElseIf BackEndDatabase = conSQLDatabase Then
+                ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ' This fix is for MSA-694
                     ZapSQLTable("[" & GetSQLTablesName() & "MainDBtblADServers]", GetSQLDBName(), "[Domain Name]=" & Quotes(strDomainName))
                 End If

@@ -16,12 +16,12 @@ Partial Public Class ADConnectionManager
         Dim objfrmEnumeration As frmEnumeration = New frmEnumeration
         Try
             If ConnectionTable.Rows.Count > 0 Then
-                uy.OnProcessStatusUpdate("Collecting existing connection information...")
+                processupdater.OnProcessStatusUpdate("Collecting existing connection information...")
                 drColl = ConnectionTable.Select("[Domain Name]=" & Quotes(strDomainName))
                 ' Only the first matching row is edited; Exit For stops after one dialog has been
                 ' shown.
                 For Each dr In drColl
-                    uy.OnProcessStatusUpdate("Loading connection information...")
+                    processupdater.OnProcessStatusUpdate("Loading connection information...")
                     objConnectionInfo.OperationMode = 1
                     If String.Equals(dr(2).ToString(), "1", StringComparison.InvariantCultureIgnoreCase) Then
                         objConnectionInfo.SelectDomain = True
@@ -356,8 +356,8 @@ L1:
             blnResult = True
 
             '' Enumerate Domain Computers.
-            uy.OnProcessStatusUpdate("Enumerating servers....")
-            uy.OnProcessStatusUpdate("Enumerating servers in domain" & Space(1) & strDomain)
+            processupdater.OnProcessStatusUpdate("Enumerating servers....")
+            processupdater.OnProcessStatusUpdate("Enumerating servers in domain" & Space(1) & strDomain)
 
             '' MainDb is constant value.
             strSQLTableName = String.Empty
@@ -409,7 +409,7 @@ L1:
                 End If
             End If
 
-            uy.OnProcessStatusUpdate("Loading computers...")
+            processupdater.OnProcessStatusUpdate("Loading computers...")
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "mGlob", "GetADComputersInDomainForCombo")

@@ -413,7 +413,7 @@ Partial Public Class ADConnectionManager
     Public Shared Sub MakeNewForestConnection(ByVal dgGrid As DataGridView)
         Try
             Dim objfrmForestEntry As New frmForestEnumeration()
-            objfrmForestEntry.OperationMode = ModeEnum.NewLogon
+            objfrmForestEntry.OperationMode = frmEnumeration.Mode.Create
             If objfrmForestEntry.ShowDialog() = DialogResult.OK Then
                 LoadExistingForestConnection(dgGrid)
             End If

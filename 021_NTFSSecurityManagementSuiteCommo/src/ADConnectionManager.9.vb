@@ -523,8 +523,8 @@ Partial Public Class ADConnectionManager
         Dim strDCName, strUserName, strPassword As String
         Dim blnIsLocal As Boolean = False
         Try
-            OnProcessStatusUpdate("Connecting...")
-            OnProcessStatusUpdate("Initializing connection....")
+            processupdater.OnProcessStatusUpdate("Connecting...")
+            processupdater.OnProcessStatusUpdate("Initializing connection....")
             ForestEnumUserName = String.Empty
             ForestEnumPassword = String.Empty
             ' Nothing happens unless the grid has a selected row.
@@ -536,13 +536,13 @@ Partial Public Class ADConnectionManager
                 ' logon context.
                 If ProfileManagment.IsProfileExists(strUserName) Then
                     strPassword = ProfileManagment.GetPasswordForProfile(strUserName)
-                    If MakeForestBinding(strDCName, strUserName, strPassword, False, UpdaterUI) Then
-                        OnProcessStatusUpdate("Binding to domain controller:" & Space(1) & strDCName)
+                    If MakeForestBinding(strDCName, strUserName, strPassword, False, processupdater.UpdaterUI) Then
+                        processupdater.OnProcessStatusUpdate("Binding to domain controller:" & Space(1) & strDCName)
                         dgConnectEntries.SelectedRows(0).Cells("forestConnectionStatus").Value = "Connected"
                         dgConnectEntries.SelectedRows(0).Cells("forestConnectionStatus").Style.BackColor = Color.Green
                         ForestEnumUserName = strUserName
                         ForestEnumPassword = strPassword
-                        OnProcessStatusUpdate("Updating connection information....")
+                        processupdater.OnProcessStatusUpdate("Updating connection information....")
                         UpdateForestConnectionTable(strDCName, "Connected")
                         blnSucess = True
                     Else
@@ -580,19 +580,19 @@ Partial Public Class ADConnectionManager
                     If blnIsLocal = False AndAlso String.IsNullOrEmpty(ForestEnumPassword) Then
                         Dim objfrmPasswordConnect = New frmPasswordConnect(strDCName, strUserName)
                         objfrmPasswordConnect.IsForestEnum = True
-                        If objfrmPasswordConnect.ShowDialog(UpdaterUI) = DialogResult.OK Then
+                        If objfrmPasswordConnect.ShowDialog(processupdater.UpdaterUI) = DialogResult.OK Then
                             ForestEnumUserName = strUserName
                             ForestEnumPassword = objfrmPasswordConnect.txtPassword.Text.Trim()
                         End If
                     End If
                     If blnIsLocal = False Then
                         If Not String.IsNullOrEmpty(ForestEnumUserName) AndAlso Not String.IsNullOrEmpty(ForestEnumPassword) Then
-                            ConnectToForest(strDCName, blnIsLocal, UpdaterUI, dgConnectEntries)
+                            ConnectToForest(strDCName, blnIsLocal, processupdater.UpdaterUI, dgConnectEntries)
                         End If
                     Else
                         ' Logon-context connections are attempted even when no user name or
                         ' password is known.
-                        ConnectToForest(strDCName, blnIsLocal, UpdaterUI, dgConnectEntries)
+                        ConnectToForest(strDCName, blnIsLocal, processupdater.UpdaterUI, dgConnectEntries)
                     End If
                 End If
             End If

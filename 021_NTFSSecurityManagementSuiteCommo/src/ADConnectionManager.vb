@@ -667,12 +667,12 @@ Partial Public Class ADConnectionManager
         ' only from what LoadADDomainList writes afterwards.
         If ABForced = True Then
 
-            If BackEndDatabase = mGlob.DatabaseInUse.AccessDB Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 '--Reset lsit
                 Zap("tblADDomains", CurrentPath("NTFSSAMain.lst", True), "")
                 Zap("tblADServers", CurrentPath("NTFSSAMain.lst", True), "")
-            ElseIf BackEndDatabase = mGlob.DatabaseInUse.MSSQLDB Then
+            ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' SQL Server tables carry the GetSQLTablesName prefix plus "MainDB" and are
                 ' bracketed because the name is built at run time; the Access list uses the bare
                 ' table name.
@@ -680,7 +680,7 @@ Partial Public Class ADConnectionManager
                 ZapSQLTable("[" & GetSQLTablesName() & "MainDBtblADServers]", GetSQLDBName(), "")
             End If
         End If
-        If BackEndDatabase = mGlob.DatabaseInUse.MSSQLDB Then
+        If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ' Only SQL Server needs the "MainDB" part in the table name; for Access the name stays
             ' empty and the Access query names the table directly.
             vttabName = "MainDB"
@@ -694,19 +694,19 @@ Partial Public Class ADConnectionManager
         ' Runs before the list is opened, so the read below sees whatever this call stores.
         LoadADDomainList()
 
-        If BackEndDatabase = mGlob.DatabaseInUse.AccessDB Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ADOConnection = CreateObject("ADODB.Connection")
             ADORecordSet = CreateObject("ADODB.Recordset")
             blbool = OpenConnection(ADOConnection, CurrentPath("NTFSSAMain.lst", True))
-        ElseIf BackEndDatabase = mGlob.DatabaseInUse.MSSQLDB Then
+        ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             blbool = OpenDBConnectionEx(ADOConnection, GetSQLDBName())
         End If
 
         If blbool = True Then
 
-            If BackEndDatabase = mGlob.DatabaseInUse.AccessDB Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 blboolRESET = OpenRecordSet(ADORecordSet, "Select distinct * from tblADDomains", ADOConnection, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient)
-            ElseIf BackEndDatabase = mGlob.DatabaseInUse.MSSQLDB Then
+            ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blboolRESET = OpenRecordsetEx(ADOConnection, ADORecordSet, "Select distinct * from [" & GetSQLTablesName() & vttabName & "tblADDomains]")
             End If
 
@@ -756,13 +756,13 @@ Partial Public Class ADConnectionManager
 CleanUp:
         ' The close call must match the open call: Access uses the plain helpers, SQL Server the
         ' Ex helpers.
-        If BackEndDatabase = mGlob.DatabaseInUse.AccessDB Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(ADORecordSet, True)
         Else
             CloseRecordsetEx(ADORecordSet)
         End If
 
-        If BackEndDatabase = mGlob.DatabaseInUse.AccessDB Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(ADOConnection)
             ' Both cleanup branches leave the function here so the normal path never falls through
             ' into the error handler at L1.
@@ -790,21 +790,21 @@ L1:
         Dim objEntry As DirectoryEntry
         Try
 
-            If BackEndDatabase = mGlob.DatabaseInUse.AccessDB Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ADOConnection = CreateObject("ADODB.Connection")
                 ADORecordSet = CreateObject("ADODB.Recordset")
                 blbool = OpenConnection(ADOConnection, CurrentPath("NTFSSAMain.lst", True))
-            ElseIf BackEndDatabase = mGlob.DatabaseInUse.MSSQLDB Then
+            ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blbool = OpenDBConnectionEx(ADOConnection, GetSQLDBName())
             End If
 
             If blbool = True Then
 
-                If BackEndDatabase = mGlob.DatabaseInUse.AccessDB Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' The "where 1=2" filter opens an empty recordset, so no existing rows are
                     ' read; it only supplies the columns that AddNew fills.
                     blboolRESET = OpenRecordSet(ADORecordSet, "select * from [tblADDomains] where 1=2", ADOConnection, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic, CursorLocationEnum.adUseClient)
-                ElseIf BackEndDatabase = mGlob.DatabaseInUse.MSSQLDB Then
+                ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     blboolRESET = OpenRecordsetEx(ADOConnection, ADORecordSet, "select * from [" & GetSQLTablesName() & "MainDBtblADDomains]" & " where 1=2")
                 End If
 
@@ -831,14 +831,14 @@ L1:
 
                 ' The recordset is closed here only when the connection opened; the connection
                 ' close below runs either way.
-                If BackEndDatabase = mGlob.DatabaseInUse.AccessDB Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(ADORecordSet, True)
                 Else
                     CloseRecordsetEx(ADORecordSet)
                 End If
             End If
 
-            If BackEndDatabase = mGlob.DatabaseInUse.AccessDB Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(ADOConnection)
             Else
                 CloseDBConnectionEx(ADOConnection)

@@ -119,7 +119,7 @@ Public Class DirectoryServiceUtilities
                         ' A missing value is reported as access denied; the exception is
                         ' rethrown, so one controller without the property stops the whole
                         ' scan.
-                        Dim Message As String = DatePropertyName & "- Access denied for the account " & Quotes(IIf(String.IsNullOrEmpty(UserName), g.User.Name, UserName)) & " on " & DistinguishedName & " or directory property cannot be found in the cache"
+                        Dim Message As String = DatePropertyName & "- Access denied for the account " & Quotes(IIf(String.IsNullOrEmpty(UserName), My.User.Name, UserName)) & " on " & DistinguishedName & " or directory property cannot be found in the cache"
                         WriteToLog(0, Message, fw, "GetLatestDateFromDCsForLargeIntegerType")
                         Throw New System.UnauthorizedAccessException(Message)
                     End If

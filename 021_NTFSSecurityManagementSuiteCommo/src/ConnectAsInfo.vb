@@ -161,7 +161,7 @@ End Property
 ''' Returns Nothing for a property name not listed below. PropertyName is ByRef but is never
 ''' reassigned.
 ''' </summary>
-Public Function GetInfo(ByRef PropertyName As ConnectionManager.ConMGRPropertyEnum) As Object
+Public Function GetInfo(ByRef PropertyName As mVariables.ConMGRPropertyEnum) As Object
     '=========================================================================
     'API:         GetInfo
     '
@@ -182,24 +182,24 @@ Public Function GetInfo(ByRef PropertyName As ConnectionManager.ConMGRPropertyEn
     'Based on PropertyName, cast requested property value Get Info
     '=========================================================================
     Select Case PropertyName
-        Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyDomainName
+        Case mVariables.ConMGRPropertyEnum.ConMgrPropertyDomainName
             vGetInfo = DomainName
-        Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyHostName
+        Case mVariables.ConMGRPropertyEnum.ConMgrPropertyHostName
             vGetInfo = HostName
-        Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyUserName
+        Case mVariables.ConMGRPropertyEnum.ConMgrPropertyUserName
             vGetInfo = UserName
-        Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyPassword
+        Case mVariables.ConMGRPropertyEnum.ConMgrPropertyPassword
             vGetInfo = Password
-        Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyConnectionStatus
+        Case mVariables.ConMGRPropertyEnum.ConMgrPropertyConnectionStatus
             vGetInfo = ConnectionStatus
-        Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyLoginCanceled
+        Case mVariables.ConMGRPropertyEnum.ConMgrPropertyLoginCanceled
             vGetInfo = LoginCanceled
-        Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyConnectionID
+        Case mVariables.ConMGRPropertyEnum.ConMgrPropertyConnectionID
             vGetInfo = ConnectionID
-        Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyLastConnectionError
+        Case mVariables.ConMGRPropertyEnum.ConMgrPropertyLastConnectionError
             ' Fetching the last error here consumes it. See LastConnectError.
             vGetInfo = LastConnectError
-        Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyLastConnectionErrorDesc
+        Case mVariables.ConMGRPropertyEnum.ConMgrPropertyLastConnectionErrorDesc
             ' Fetching the description here also clears it.
             vGetInfo = LastConnectErrorDesc
     End Select
@@ -215,7 +215,7 @@ End Function
 ''' cannot convert, such as text for LoginCanceled, throws InvalidCastException. Unknown
 ''' property names are ignored.
 ''' </summary>
-Public Sub SetInfo(ByRef PropertyName As ConnectionManager.ConMGRPropertyEnum, ByRef varPropValue As Object)
+Public Sub SetInfo(ByRef PropertyName As mVariables.ConMGRPropertyEnum, ByRef varPropValue As Object)
     '=========================================================================
     'API:         SetInfo
     '
@@ -230,25 +230,25 @@ Public Sub SetInfo(ByRef PropertyName As ConnectionManager.ConMGRPropertyEnum, B
     'Returns:     None
     '=========================================================================
     Select Case PropertyName
-        Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyDomainName
+        Case mVariables.ConMGRPropertyEnum.ConMgrPropertyDomainName
             DomainName = varPropValue
-        Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyHostName
+        Case mVariables.ConMGRPropertyEnum.ConMgrPropertyHostName
             HostName = varPropValue
-        Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyUserName
+        Case mVariables.ConMGRPropertyEnum.ConMgrPropertyUserName
             UserName = varPropValue
-        Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyPassword
+        Case mVariables.ConMGRPropertyEnum.ConMgrPropertyPassword
             Password = varPropValue
-        Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyConnectionStatus
+        Case mVariables.ConMGRPropertyEnum.ConMgrPropertyConnectionStatus
             ' The Object is converted to ConMGRConnectionStatusEnum through its underlying
             ' number, so any integer is accepted, even one the enum does not name.
             ConnectionStatus = varPropValue
-        Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyLoginCanceled
+        Case mVariables.ConMGRPropertyEnum.ConMgrPropertyLoginCanceled
             LoginCanceled = varPropValue
-        Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyConnectionID
+        Case mVariables.ConMGRPropertyEnum.ConMgrPropertyConnectionID
             ConnectionID = varPropValue
-        Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyLastConnectionError
+        Case mVariables.ConMGRPropertyEnum.ConMgrPropertyLastConnectionError
             LastConnectError = varPropValue
-        Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyLastConnectionErrorDesc
+        Case mVariables.ConMGRPropertyEnum.ConMgrPropertyLastConnectionErrorDesc
             LastConnectErrorDesc = varPropValue
     End Select
 End Sub

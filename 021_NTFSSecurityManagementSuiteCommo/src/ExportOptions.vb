@@ -29,7 +29,7 @@ Public Class ExportOptions
 	''' </summary>
 	Private Sub frmExportOptions_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 		Try
-			If ADConnectionManager.BackEndDatabase = GE_BACKENDDATABASE.SQLServer Then
+			If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 				cmbFileType.Items.Clear()
 				cmbFileType.Items.Add("HTML")
 				cmbFileType.Items.Add("CSV")

@@ -683,10 +683,10 @@ errHandler:
             ' Only BackEndDatabase = 1 opens a connection. Otherwise an unopened SqlConnection is
             ' returned, and the callers' State checks skip the write.
             If ADConnectionManager.BackEndDatabase = 1 Then
-                If ADConnectionManager.CurrentAuthMode = AUTH_MODE.USERNAME Then
+                If ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.SQLAuthentication Then
                     strConnection = "Data Source=" & ADConnectionManager.SQLServerName & ";Initial Catalog=" & ADConnectionManager.GetSQLDBName() &
                                   ";User ID=" & ADConnectionManager.SQLServerUserName & ";Password=" & ADConnectionManager.SQLServerUserPassword
-                ElseIf ADConnectionManager.CurrentAuthMode = AUTH_MODE.WINDOWS Then
+                ElseIf ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication Then
                     strConnection = "Data Source=" & ADConnectionManager.SQLServerName & ";Initial Catalog=" & ADConnectionManager.GetSQLDBName() & ";Integrated Security=SSPI"
                 End If
                 ' With an auth mode other than the two handled above, the string stays empty and

@@ -32,7 +32,7 @@ Partial Public Module mGlob
 
         Print(FileNumber, "Date and Time:")
         ' Dates are written month-day-year, followed by the time on the same line.
-        Print(FileNumber, String.Format(Month(Now), "0#") & "-" & String.Format(Day(Now), "0#") & "-" & String.Format(Year(Now), "####"))
+        Print(FileNumber, String.Format(Month(Now), "0#") & "-" & String.Format(DateAndTime.Day(Now), "0#") & "-" & String.Format(Year(Now), "####"))
         PrintLine(FileNumber, " " & String.Format(Hour(Now), "0#") & ":" & String.Format(Minute(Now), "0#") & ":" & String.Format(Second(Now), "0#")) ' Right justify string in field.
 
         PrintLine(FileNumber, "Folder\File path:" & Space(1) & path)
@@ -71,7 +71,7 @@ ERR:
         End If
 
         Print(FileNumber, "Date and Time:")
-        Print(FileNumber, String.Format(Month(Now), "0#") & "-" & String.Format(Day(Now), "0#") & "-" & String.Format(Year(Now), "####"))
+        Print(FileNumber, String.Format(Month(Now), "0#") & "-" & String.Format(DateAndTime.Day(Now), "0#") & "-" & String.Format(Year(Now), "####"))
         PrintLine(FileNumber, " " & String.Format(Hour(Now), "0#") & ":" & String.Format(Minute(Now), "0#") & ":" & String.Format(Second(Now), "0#")) ' Right justify string in field.
 
         PrintLine(FileNumber, "Folder\File path:" & Space(1) & path)
@@ -107,7 +107,7 @@ ERR:
         End If
 
         Print(FileNumber, "Date and Time:")
-        Print(FileNumber, String.Format(Month(Now), "0#") & "-" & String.Format(Day(Now), "0#") & "-" & String.Format(Year(Now), "####"))
+        Print(FileNumber, String.Format(Month(Now), "0#") & "-" & String.Format(DateAndTime.Day(Now), "0#") & "-" & String.Format(Year(Now), "####"))
         PrintLine(FileNumber, " " & String.Format(Hour(Now), "0#") & ":" & String.Format(Minute(Now), "0#") & ":" & String.Format(Second(Now), "0#")) ' Right justify string in field.
 
         PrintLine(FileNumber, "Folder\File path:" & Space(1) & path)
@@ -138,7 +138,7 @@ ERR:
         PrintLine(FileNumber, "Template Name:" & Space(1) & Reportname)
 
         Print(FileNumber, "Date and Time:")
-        Print(FileNumber, String.Format(Month(Now), "0#") & "-" & String.Format(Day(Now), "0#") & "-" & String.Format(Year(Now), "####"))
+        Print(FileNumber, String.Format(Month(Now), "0#") & "-" & String.Format(DateAndTime.Day(Now), "0#") & "-" & String.Format(Year(Now), "####"))
         PrintLine(FileNumber, " " & String.Format(Hour(Now), "0#") & ":" & String.Format(Minute(Now), "0#") & ":" & String.Format(Second(Now), "0#")) ' Right justify string in field.
 
         PrintLine(FileNumber, "Folder\File path:")
@@ -187,7 +187,7 @@ ERR:
         PrintLine(FileNumber, "")
         PrintLine(FileNumber, "<Inheritance Change>")
         Print(FileNumber, "Date Time:")
-        Print(FileNumber, String.Format(Month(Now), "0#") & "-" & String.Format(Day(Now), "0#") & "-" & String.Format(Year(Now), "####"))
+        Print(FileNumber, String.Format(Month(Now), "0#") & "-" & String.Format(DateAndTime.Day(Now), "0#") & "-" & String.Format(Year(Now), "####"))
         PrintLine(FileNumber, " " & String.Format(Hour(Now), "0#") & ":" & String.Format(Minute(Now), "0#") & ":" & String.Format(Second(Now), "0#")) ' Right justify string in field.
         PrintLine(FileNumber, "Folder\File path:" & Space(1) & path)
         PrintLine(FileNumber, Space(1) & inheritancetask & " Was Applied")

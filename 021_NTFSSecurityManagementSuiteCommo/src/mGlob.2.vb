@@ -7,11 +7,11 @@ Partial Public Module mGlob
     End Function
 
     Public Function ToAscii(ByRef strIn As String) As String
-        ToAscii = UnicodeConversion(strIn, ConversionEnum.FromUniCode)
+        ToAscii = Conversion(strIn, ConversionEnum.FromUniCode)
     End Function
 
     Public Function ToUnicode(ByRef strIn As String) As String
-        ToUnicode = UnicodeConversion(strIn, ConversionEnum.ToUnicode)
+        ToUnicode = Conversion(strIn, ConversionEnum.ToUnicode)
     End Function
 
     Public Function ActivateDlg(ByRef hWindow As Integer)

@@ -79,9 +79,9 @@ Err_Handler:
 
         ' Cleanup runs only when the backend is NTFS_DB; with any other backend these ADODB
         ' objects are not closed here.
-        If (ADConnectionManager.BackEndDatabase = BackEndDatabaseTypeEnum.NTFS_DB) Then CloseRecordset(objRscEvalSourceDB, True)
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then CloseRecordset(objRscEvalSourceDB, True)
 
-        If (ADConnectionManager.BackEndDatabase = BackEndDatabaseTypeEnum.NTFS_DB) Then CloseConnection(objCnEvalDB)
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then CloseConnection(objCnEvalDB)
 
         GetAppEvalDomainList = blnGetAppEvalDomainList
 
@@ -163,9 +163,9 @@ Err_Handle:
             ' enumeration. Domains and servers are cleared together so the two lists stay
             ' consistent.
             If (blnRefreshList) Then
-                If (ADConnectionManager.BackEndDatabase = BackEndDatabaseTypeEnum.NTFS_DB) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
 
-                    If (ADConnectionManager.EnumerationMode = EnumerationModeTypeEnum.NTFS_DOMAIN_ENUMERATION) Then
+                    If (ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION) Then
                         Zap("tblDomains", strDatabasePathName, "")
                         Zap("tblServers", strDatabasePathName, "")
                     Else
@@ -174,10 +174,10 @@ Err_Handle:
                     End If
 
 
-                ElseIf (ADConnectionManager.BackEndDatabase = BackEndDatabaseTypeEnum.NTFS_DB_SQL) Then
+                ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
 
 
-                    If (ADConnectionManager.EnumerationMode = EnumerationModeTypeEnum.NTFS_DOMAIN_ENUMERATION) Then
+                    If (ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION) Then
                         ' SQL table names carry the prefix from GetSQLTablesName and are bracketed
                         ' here, because ZapSQLTable puts the name into the statement as given.
                         ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & "MainDBtblDomains]", strDatabasePathName, "")
@@ -191,14 +191,14 @@ Err_Handle:
                 End If
             End If
 
-            If (ADConnectionManager.BackEndDatabase = BackEndDatabaseTypeEnum.NTFS_DB) Then
-                If (ADConnectionManager.EnumerationMode = EnumerationModeTypeEnum.NTFS_DOMAIN_ENUMERATION) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
+                If (ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION) Then
                     strSQL = NTFS_MDB_DOMAIN_QUERY
                 Else
                     strSQL = "Select * from [tblADDomains]"
                 End If
             ElseIf (ADConnectionManager.BackEndDatabase = 1) Then
-                If (ADConnectionManager.EnumerationMode = EnumerationModeTypeEnum.NTFS_DOMAIN_ENUMERATION) Then
+                If (ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION) Then
                     strSQL = "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblDomains]"
                 Else
                     strSQL = "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblADDomains]"
@@ -212,15 +212,15 @@ Err_Handle:
                 'set the required properties of the ark module.
                 objARKInfo.ErrorLogFileName = CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
 
-                If (ADConnectionManager.BackEndDatabase = BackEndDatabaseTypeEnum.NTFS_DB) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
 
                     objARKInfo.IsMDB = True
 
-                ElseIf (ADConnectionManager.BackEndDatabase = BackEndDatabaseTypeEnum.NTFS_DB_SQL) Then
+                ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
 
                     objARKInfo.IsMDB = False
 
-                    If (ADConnectionManager.EnumerationMode = EnumerationModeTypeEnum.NTFS_DOMAIN_ENUMERATION) Then
+                    If (ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION) Then
 
                         ' The "where 1=2" filter returns no rows. This call only provides a
                         ' recordset on the domains table for the enumerator to use.
@@ -238,7 +238,7 @@ Err_Handle:
 
                 ' Only domain enumeration runs through ARKInfo. In the other mode the connection
                 ' manager reports the status instead.
-                If (ADConnectionManager.EnumerationMode = EnumerationModeTypeEnum.NTFS_DOMAIN_ENUMERATION) Then
+                If (ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION) Then
 
                     objARKInfo.GetDomainList(strDatabasePathName)
 
@@ -249,9 +249,9 @@ Err_Handle:
                 End If
 
 
-                If (ADConnectionManager.BackEndDatabase = BackEndDatabaseTypeEnum.NTFS_DB_SQL) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
 
-                    If (ADConnectionManager.EnumerationMode = EnumerationModeTypeEnum.NTFS_DOMAIN_ENUMERATION) Then
+                    If (ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION) Then
 
                         'close record-sets and connections.
                         CloseRecordsetEx(objRS)
@@ -557,11 +557,11 @@ Err_Handle:
 
         Try
 
-            If (ADConnectionManager.BackEndDatabase = BackEndDatabaseTypeEnum.NTFS_DB_SQL) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
 
-                If (ADConnectionManager.CurrentAuthMode = AuthenticationModeEnum.NTFS_SQLSERVER_LOGON) Then
+                If (ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.SQLAuthentication) Then
                     strTemp = "Data Source=" & ADConnectionManager.SQLServerName & ";Initial Catalog=" & strDatabaseName & ";User ID=" & ADConnectionManager.SQLServerUserName & ";Password=" & ADConnectionManager.SQLServerUserPassword
-                ElseIf (ADConnectionManager.CurrentAuthMode = AuthenticationModeEnum.NTFS_DOMAIN_SERVER_LOGON) Then
+                ElseIf (ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication) Then
                     strTemp = "Data Source=" & ADConnectionManager.SQLServerName & ";Initial Catalog=" & strDatabaseName & ";Integrated Security=SSPI"
                 End If
 
@@ -685,15 +685,15 @@ Err_Handle:
 
         Try
 
-            If (ADConnectionManager.BackEndDatabase = BackEndDatabaseTypeEnum.NTFS_DB_SQL) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
 
                 'create the connection object.
                 objCnSrc = CreateObject("ADODB.Connection")
 
                 'set the connection string.
-                If (ADConnectionManager.CurrentAuthMode = NTFSSecurityManagementSuiteCommon.AuthenticationModeEnum.NTFS_SQLSERVER_LOGON) Then
+                If (ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.SQLAuthentication) Then
                     objCnSrc.ConnectionString = "Provider=sqloledb;Data Source=" & ADConnectionManager.SQLServerName & ";Initial Catalog=" & strDestDBId & ";User ID=" & ADConnectionManager.SQLServerUserName & ";Password=" & ADConnectionManager.SQLServerUserPassword
-                ElseIf (ADConnectionManager.CurrentAuthMode = NTFSSecurityManagementSuiteCommon.AuthenticationModeEnum.NTFS_DOMAIN_SERVER_LOGON) Then
+                ElseIf (ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication) Then
                     objCnSrc.ConnectionString = "Provider=sqloledb;Data Source=" & ADConnectionManager.SQLServerName & ";Initial Catalog=" & strDestDBId & ";Integrated Security=SSPI"
                 End If
 
@@ -724,7 +724,7 @@ Err_Handle:
 
         On Error GoTo Err_Handle
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseTypeEnum.NTFS_DB_SQL Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             Err.Clear()
 
@@ -755,7 +755,7 @@ Err_Handle:
 
         On Error GoTo Err_Handle
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseTypeEnum.NTFS_DB_SQL Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             Err.Clear()
 

@@ -15,7 +15,7 @@ Partial Public Module mGlob
 
         ' Only the SQL Server back end (1) opens anything; for any other value the recordset is
         ' left untouched and False is returned.
-        If BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = 1 Then
 
             If objRsSrc Is Nothing Then
                 objRsSrc = CreateObject("ADODB.Recordset")
@@ -57,7 +57,7 @@ Handler_Error:
 
         OpenRecordsetExWithLocation = False
 
-        If BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = 1 Then
 
             ' CursorLocation is applied only to a recordset created here; one passed in keeps its
             ' own location.
@@ -149,10 +149,10 @@ Handler_Error:
         ' on still returns True.
         GetComputersInDomainOnlyDC = True
 
-        If BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = 0 Then
             strQuery = NTFS_MDB_COMPUTER_QUERY
-        ElseIf BackEndDatabase = 1 Then
-            strQuery = "Select * from [" & GetSQLTablesName() & "MainDBtblServers]"
+        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            strQuery = "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblServers]"
         End If
 
         ' Quotes are doubled for the SQL literal, so O'Brien becomes O''Brien. This check matches
@@ -160,7 +160,7 @@ Handler_Error:
         strQuery = strQuery & " where [Domain Name]='" & Replace(strDomain, "'", "''") & "'"
 
         'Deciding If we want To enumerate through computers inside The current domain, otherwise we assume that we want to get the information from The Database
-        If Not HasData(strQuery, IIf((BackEndDatabase = 0), CurrentPath("NTFSSAMain.lst"), _
+        If Not HasData(strQuery, IIf((ADConnectionManager.BackEndDatabase = 0), CurrentPath("NTFSSAMain.lst"), _
             ADConnectionManager.GetSQLDBName())) Then
 
             'code for populating the database
@@ -170,16 +170,16 @@ Handler_Error:
 
             objARK.ErrorLogFileName = (CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"))
 
-            If BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = 0 Then
                 'passing the flag if we are in a MDB version
                 objARK.IsMDB = True
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                 'passing the flag if we are in a MDB version
                 objARK.IsMDB = False
 
                 ' The condition 1=2 matches no rows, so the recordset handed to objARK carries
                 ' only the table's columns.
-                If GetSQLRecordSet(objSQLCN, objSQLRS, GetSQLDBName(), "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblServers] where 1=2") = False Then
+                If GetSQLRecordSet(objSQLCN, objSQLRS, ADConnectionManager.GetSQLDBName(), "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblServers] where 1=2") = False Then
                     Exit Function
                 End If
 
@@ -192,7 +192,7 @@ Handler_Error:
             objARK.GetComputersInDomain(strDomain, CurrentPath("NTFSSAMain.lst"), C_USE_COMPUTER_NAME)
 
 
-            If BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = 1 Then
                 CloseRecordsetEx(objSQLRS)
                 CloseDBConnectionEx(objSQLCN)
             End If
@@ -203,7 +203,7 @@ Handler_Error:
 
         'Checking For The Numberof computers in the current Domain
 
-        If BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = 0 Then
 
             objConntmp = CreateObject("ADODB.Connection")
             objRstmp = CreateObject("ADODB.Recordset")
@@ -211,9 +211,9 @@ Handler_Error:
             OpenConnection(objConntmp, CurrentPath("NTFSSAMain.lst"))
             OpenRecordSet(objRstmp, "Select * from tblServers where [Domain Name]='" & Replace(strDomain, "'", "''") & "' and [Server Type]='DC'", objConntmp, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient)
 
-        ElseIf BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
 
-            If OpenDBConnectionEx(objConntmp, GetSQLDBName()) Then
+            If OpenDBConnectionEx(objConntmp, ADConnectionManager.GetSQLDBName()) Then
 
                 OpenRecordsetEx(objConntmp, objRstmp, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblServers] where [Domain Name]='" & Replace(strDomain, "'", "''") & "'" & " and [Server Type]='DC'")
 
@@ -265,7 +265,7 @@ Exit_Handler:
 
 
         ' Cleanup picks the close helpers matching the back end used to open the objects.
-        If BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = 0 Then
             CloseRecordset(objRstmp)
             CloseConnection(objConntmp)
         Else
@@ -324,7 +324,7 @@ Handler_Error:
         iSpace = 90 - Len(aObjectName & "-" & aFunctionName)
         ' Print adds no line break, so the date, the time and the PrintLine below form one entry
         ' line: "MM-DD-YYYY HH:MM:SS   object-function<tab>number<tab>message".
-        Print(iFileNumber, Format(Month(Now), "0#") & "-" & Format(Day(Now), "0#") & "-" & Format(Year(Now), "####"))
+        Print(iFileNumber, Format(Month(Now), "0#") & "-" & Format(DateAndTime.Day(Now), "0#") & "-" & Format(Year(Now), "####"))
         '*** Next Line indicates time And Module In Which Error occured
         Print(iFileNumber, " " & Format(Hour(Now), "0#") & ":" & Format(Minute(Now), "0#") & ":" & Format(Second(Now), "0#"))
 
@@ -392,7 +392,7 @@ Public Function GetRecordCount(ByVal strTableName As String, ByVal strDatabase A
     ' The result is 0 when the connection fails, the count on success, and -1 after any error.
     lRecCount = 0
 
-    If BackEndDatabase = 0 Then
+    If ADConnectionManager.BackEndDatabase = 0 Then
         objCN = CreateObject("ADODB.Connection")
         objRS = CreateObject("ADODB.RecordSet")
 
@@ -437,7 +437,7 @@ Exit_Handler:
 
     ' Objects already closed above are passed to the close helpers again here.
     If Not objCN Is Nothing Then
-        If BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = 0 Then
             CloseConnection(objCN)
         Else
             CloseDBConnectionEx(objCN)
@@ -446,7 +446,7 @@ Exit_Handler:
 
 
     If Not objCN Is Nothing Then
-        If BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = 0 Then
             CloseRecordset(objRS)
         Else
             CloseRecordsetEx(objRS)

@@ -11,7 +11,6 @@ Imports System.Text
 Imports NTFSSecurityManagementSuiteCommon.ProductConfiguration
 
 Partial Public Module mGlob
-    Public Const CopyRight As String = "Copyright © 2014-2019 Pelvera Software Systems Private Limited. All Rights Reserved."
     ' This is the module version number for shared
     Private ObjCommonApplicationData As String
     Public Function RetrieveDataFromConfiguration() As String
@@ -268,20 +267,20 @@ Partial Public Module mGlob
             If cboUserName.Items.Count > 0 Then
                 ' FindStringExact ignores case, so the current user is added only when no profile
                 ' matches the name in any casing.
-                nindex = cboUserName.FindStringExact(VbNTFSAuditorApplication.f.User.Name)
+                nindex = cboUserName.FindStringExact(My.User.Name)
                 If nindex = -1 Then
-                    cboUserName.Items.Add(VbNTFSAuditorApplication.f.User.Name)
+                    cboUserName.Items.Add(My.User.Name)
                 End If
 
             Else
-                cboUserName.Items.Add(VbNTFSAuditorApplication.f.User.Name)
+                cboUserName.Items.Add(My.User.Name)
             End If
             If cboUserName.Items.Count > 0 Then
                 Dim nIndexSelect As Integer = 0
 
                 ' The current user is always present by now, so this lookup finds an entry and
                 ' selects it.
-                nIndexSelect = cboUserName.FindStringExact(VbNTFSAuditorApplication.f.User.Name)
+                nIndexSelect = cboUserName.FindStringExact(My.User.Name)
                 cboUserName.SelectedIndex = nIndexSelect
             End If
         Catch ex As Exception

@@ -189,7 +189,7 @@ Partial Public Module mGlob
 			Else
 				lDomainName = AStr_DomainName
 			End If
-			If ADConnectionManager.BackEndDatabase = enumNTFSBackendDatabase.Access Then
+			If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 				SQLLocal = CreateObject("ADODB.Connection")
 				SQLRs = CreateObject("ADODB.Recordset")
 				bConnect = OpenConnection(SQLLocal, CurrentPath("NTFSSAMain.lst", True))
@@ -197,7 +197,7 @@ Partial Public Module mGlob
 				bConnect = OpenDBConnectionEx(SQLLocal, ADConnectionManager.GetSQLDBName())
 			End If
 			If bConnect = True Then
-				If ADConnectionManager.BackEndDatabase = enumNTFSBackendDatabase.Access Then
+				If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 					' Single quotes are doubled so the domain name stays one SQL literal. For
 					' example, O'Neil is written as 'O''Neil'.
 					bOpenRS = OpenRecordSet(SQLRs, "Select distinct * from tblADServers where [Domain Name]='" & lDomainName.Replace("'", "''") & "'", SQLLocal, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient)
@@ -327,13 +327,13 @@ Partial Public Module mGlob
 				End If
 				' The recordset is closed only when the connection opened. The connection close
 				' below runs either way.
-				If ADConnectionManager.BackEndDatabase = enumNTFSBackendDatabase.Access Then
+				If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 					CloseRecordset(SQLRs, True)
 				Else
 					CloseRecordsetEx(SQLRs)
 				End If
 			End If
-			If ADConnectionManager.BackEndDatabase = enumNTFSBackendDatabase.Access Then
+			If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 				CloseConnection(SQLLocal)
 			Else
 				CloseDBConnectionEx(SQLLocal)

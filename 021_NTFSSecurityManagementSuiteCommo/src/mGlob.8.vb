@@ -50,7 +50,7 @@ Partial Public Module mGlob
             ' Print does not end the line, so the label, the date and the time written by the
             ' PrintLine below share one line.
             Print(logfilenumnew, "Date Time:")
-            Print(logfilenumnew, string.Format(Month(Now), "0#") & "-" & string.Format(Day(Now), "0#") & "-" & string.Format(Year(Now), "####"))
+            Print(logfilenumnew, string.Format(Month(Now), "0#") & "-" & string.Format(DateAndTime.Day(Now), "0#") & "-" & string.Format(Year(Now), "####"))
 
             PrintLine(logfilenumnew, " " & string.Format(Hour(Now), "0#") & ":" & string.Format(Minute(Now), "0#") & ":" & string.Format(Second(Now), "0#"))
 
@@ -154,7 +154,7 @@ Partial Public Module mGlob
             End If
 
             Print(logfilenumnew, "Date Time:")
-            Print(logfilenumnew, string.Format(Month(Now), "0#") & "-" & string.Format(Day(Now), "0#") & "-" & string.Format(Year(Now), "####"))
+            Print(logfilenumnew, string.Format(Month(Now), "0#") & "-" & string.Format(DateAndTime.Day(Now), "0#") & "-" & string.Format(Year(Now), "####"))
 
             PrintLine(logfilenumnew, " " & string.Format(Hour(Now), "0#") & ":" & string.Format(Minute(Now), "0#") & ":" & string.Format(Second(Now), "0#"))
 
@@ -281,7 +281,7 @@ Partial Public Module mGlob
         PrintLine(logfilenumnew, "Template Name:" & Space(1) & Reportname)
 
         Print(logfilenumnew, "Date and Time:")
-        Print(logfilenumnew, string.Format(Month(Now), "0#") & "-" & string.Format(Day(Now), "0#") & "-" & string.Format(Year(Now), "####"))
+        Print(logfilenumnew, string.Format(Month(Now), "0#") & "-" & string.Format(DateAndTime.Day(Now), "0#") & "-" & string.Format(Year(Now), "####"))
 
         PrintLine(logfilenumnew, " " & string.Format(Hour(Now), "0#") & ":" & string.Format(Minute(Now), "0#") & ":" & string.Format(Second(Now), "0#"))
 

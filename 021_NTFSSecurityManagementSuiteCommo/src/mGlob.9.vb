@@ -22,7 +22,7 @@ nextstr:
         ' Print writes no line break, so the date and the time after it end up on one line.
         Print(sr, "Date and Time:")
         ' The "0#" format pads to two digits, so month 3 and day 5 become "03-05".
-        Print(sr, Format(Month(Now), "0#") & "-" & Format(Day(Now), "0#") & "-" & Format(Year(Now), "####"))
+        Print(sr, Format(Month(Now), "0#") & "-" & Format(DateAndTime.Day(Now), "0#") & "-" & Format(Year(Now), "####"))
         PrintLine(sr, " " & Format(Hour(Now), "0#") & ":" & Format(Minute(Now), "0#") & ":" & Format(Second(Now), "0#"))
         PrintLine(sr, "Folder\File path:")
         For Each pth As String In pathlst
@@ -63,7 +63,7 @@ nextstr:
         PrintLine(sr, Managertask)
         PrintLine(sr, "Template Name:" & Space(1) & Reportname)
         Print(sr, "Date and Time:")
-        Print(sr, Format(Month(Now), "0#") & "-" & Format(Day(Now), "0#") & "-" & Format(Year(Now), "####"))
+        Print(sr, Format(Month(Now), "0#") & "-" & Format(DateAndTime.Day(Now), "0#") & "-" & Format(Year(Now), "####"))
         PrintLine(sr, " " & Format(Hour(Now), "0#") & ":" & Format(Minute(Now), "0#") & ":" & Format(Second(Now), "0#"))
         PrintLine(sr, "Revoke Mode:")
         ' RevokeCAP is checked first, so it wins if both flags are set; if neither is set, only
@@ -126,7 +126,7 @@ nextstr:
         ' should be logged before the matching new values.
         If (String.Equals(typeofval, "Old Values:", StringComparison.InvariantCultureIgnoreCase)) Then
             Print(sr, "Date and Time:")
-            Print(sr, Format(Month(Now), "0#") & "-" & Format(Day(Now), "0#") & "-" & Format(Year(Now), "####"))
+            Print(sr, Format(Month(Now), "0#") & "-" & Format(DateAndTime.Day(Now), "0#") & "-" & Format(Year(Now), "####"))
             PrintLine(sr, " " & Format(Hour(Now), "0#") & ":" & Format(Minute(Now), "0#") & ":" & Format(Second(Now), "0#"))
             PrintLine(sr, typeofval)
         Else
@@ -164,7 +164,7 @@ nextstr:
         End If
 
         Print(sr, "Date and Time:")
-        Print(sr, Format(Month(Now), "0#") & "-" & Format(Day(Now), "0#") & "-" & Format(Year(Now), "####"))
+        Print(sr, Format(Month(Now), "0#") & "-" & Format(DateAndTime.Day(Now), "0#") & "-" & Format(Year(Now), "####"))
         PrintLine(sr, " " & Format(Hour(Now), "0#") & ":" & Format(Minute(Now), "0#") & ":" & Format(Second(Now), "0#"))
         PrintLine(sr, "Folder\File path:" & Space(1) & path)
         PrintLine(sr, "Accounts:")
@@ -211,7 +211,7 @@ err1:
         PrintLine(sr, Managertask)
         PrintLine(sr, "Template Name:" & Space(1) & Reportname)
         Print(sr, "Date and Time:")
-        Print(sr, Format(Month(Now), "0#") & "-" & Format(Day(Now), "0#") & "-" & Format(Year(Now), "####"))
+        Print(sr, Format(Month(Now), "0#") & "-" & Format(DateAndTime.Day(Now), "0#") & "-" & Format(Year(Now), "####"))
         PrintLine(sr, " " & Format(Hour(Now), "0#") & ":" & Format(Minute(Now), "0#") & ":" & Format(Second(Now), "0#"))
         ' This heading is written even when the list is empty.
         PrintLine(sr, "Selected options:")

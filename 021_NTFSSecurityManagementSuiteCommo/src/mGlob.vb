@@ -36,7 +36,6 @@ Partial Public Module mGlob
     Public Const BIF_RETURNONLYFSDIRS As Short = &H1
     Public Const VersionNumber As String = "2.4"
     Public Const DefaultCaption As String = "Pelvera NTFS Security Management Suite"
-    Public Const CopyRight As String = "Copyright © 2014-2019 Example Corp. All Rights Reserved."
     ''' <summary>
     ''' When used as a delimiter, any stored value that contains this sequence would be split at it.
     ''' </summary>
@@ -660,7 +659,7 @@ Partial Public Module mGlob
     ''' The structure returned in DomainControllerInfo must be released with NetApiBufferFree.
     ''' </summary>
     <System.Runtime.InteropServices.DllImportAttribute("Netapi32.dll", EntryPoint:="DsGetDcName", CharSet:=System.Runtime.InteropServices.CharSet.Unicode)>
-    Private Function DsGetDcName(ByVal ComputerName As String, ByVal DomainName As String, ByVal DomainGuid As Integer, ByVal SiteName As String, ByVal Flags As WqVIn, ByRef DomainControllerInfo As IntPtr) As Integer
+    Private Function DsGetDcName(ByVal ComputerName As String, ByVal DomainName As String, ByVal DomainGuid As Integer, ByVal SiteName As String, ByVal Flags As DSGETDCNAME_FLAGS, ByRef DomainControllerInfo As IntPtr) As Integer
     End Function
 
     <System.Runtime.InteropServices.DllImportAttribute("Netapi32.dll", EntryPoint:="NetApiBufferFree")>

@@ -5,7 +5,6 @@ Partial Public Module mGlob
     ''' <summary>
     ''' Printed as the third line of every log header written in this module.
     ''' </summary>
-    Public Const CopyRight As String = "Copyright © 2014-2019 Pelvera Software Systems Private Limited. All Rights Reserved."
 
 
 #Region "Task option: Log file"
@@ -249,7 +248,7 @@ Partial Public Module mGlob
 
         ' Each entry is one line: date, time, three spaces, "object-function", then a tab, the
         ' error number, a tab and the message.
-        Print(FF, String.Format(Month(Now), "0#") & "-" & String.Format(Day(Now), "0#") & "-" & String.Format(Year(Now), "####"))
+        Print(FF, String.Format(Month(Now), "0#") & "-" & String.Format(DateAndTime.Day(Now), "0#") & "-" & String.Format(Year(Now), "####"))
         Print(FF, " " & String.Format(Hour(Now), "0#") & ":" & String.Format(Minute(Now), "0#") & ":" & String.Format(Second(Now), "0#"))
         PrintLine(FF, Space(3) & aObjectName & "-" & aFunctionName & vbTab & aErrorNumber & vbTab & aErrorMessage)
 

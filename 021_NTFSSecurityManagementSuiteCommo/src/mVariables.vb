@@ -179,6 +179,8 @@ Public Module mVariables
         ConMGRPropertyLoginCanceled
         ConMGRPropertyConnectionID
         ConMGRPropertyConnectionStatus
+        ConMGRPropertyLastConnectionError
+        ConMGRPropertyLastConnectionErrorDesc
     End Enum
 
     Public Enum ConMGRConnectionStatusEnum
