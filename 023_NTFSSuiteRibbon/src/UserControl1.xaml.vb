@@ -2,7 +2,7 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
 Imports System.Windows.Media
-Imports Microsoft.Windows.Controls.Ribbon
+Imports System.Windows.Controls.Ribbon
 
 Partial Public Class UserControl1
 
