@@ -50,8 +50,8 @@ Partial Public Module mGlob
     ''' nothing sets None.
     ''' </summary>
     Public Enum FENNODEXEvalType
-        Evaluation = 0
-        None = 1
+        None = 0
+        Evaluation = 1
     End Enum
 
     ' ADO values, so these pass straight to the recordset objects.
@@ -149,6 +149,51 @@ Partial Public Module mGlob
         Public lParam As Integer
         Public iImage As Integer
     End Structure
+
+    ' The About dialog's callbacks (see ShowAboutDialog).
+    Private ReadOnly AppDataFolderChangedCallback As New ZalvaVikLib.VerifyLicense.UpdateApplicationFolder(AddressOf OnAppDataFolderChanged)
+    Private ReadOnly LicenseActivatedCallback As New ZalvaVikLib.VerifyLicense.LicenseActivated(Sub(evalType, bSend) OnLicenseActivated(CType(evalType, FENNODEXEvalType), bSend))
+    Private ReadOnly ProductUpgradeCallback As New ZalvaVikLib.VerifyLicense.UpgradeNow(AddressOf OnProductUpgrade)
+
+    ''' <summary>
+    ''' Sets the licence globals for a module. The program runs as an evaluation counted from its
+    ''' first run (the record ZalvaVikLib keeps in the data folder, as EvalValidation does): the
+    ''' evaluation type, the day of it, its length and whether it has expired. blnActivate opens the
+    ''' activation, which always refuses.
+    ''' </summary>
+    Public Sub CheckEval(ByVal blnActivate As Boolean, ByVal strModuleName As String, ByVal strModuleVersion As String)
+        Dim oLic As ZalvaVikLib.VerifyLicense
+        Try
+            If blnActivate Then
+                Using frmActivate As New ZalvaVikLib.LicenseForm()
+                    frmActivate.ShowDialog()
+                End Using
+            End If
+            oLic = New ZalvaVikLib.VerifyLicense(CommonApplicationPath)
+            gstrModuleName = strModuleName
+            gstrModuleversion = strModuleVersion
+            gFennodexEvalType = FENNODEXEvalType.Evaluation
+            GB_FullVersion = False
+            gstrLicenseType = "Evaluation"
+            gstrLicenseDisplayName = "Evaluation"
+            Select Case strModuleName
+                Case "NTFS Security Auditor"
+                    gstrAuditorLicenseType = gstrLicenseType
+                Case "NTFS Security Manager"
+                    gstrManagerLicenseType = gstrLicenseType
+                Case "NTFS Change Auditor"
+                    gstrChangeAuditorLicenseType = gstrLicenseType
+            End Select
+            giMaxEvalDays = ZalvaVikLib.VerifyLicense.EvaluationDays
+            giNthEvalDay = CShort(Math.Min(oLic.GetCurrentDay(), Short.MaxValue))
+            gblnEvalExpired = oLic.islicExpired
+            gStr_EvalMesg = String.Format("This is day {0} of the {1}-day evaluation of {2}.", giNthEvalDay, giMaxEvalDays, strModuleName)
+            GStr_EvalExpMesg = String.Format("The {0}-day evaluation of {1} has expired.", giMaxEvalDays, strModuleName)
+        Catch ex As Exception
+            gblnEvalExpired = True
+            WriteToLog(Err.Number, ex.Message, LOG_SOURCE_NAME, "CheckEval")
+        End Try
+    End Sub
 
     ''' <summary>Runs a statement on an open SQL connection; False when it is not open or fails.</summary>
     Public Function ExecuteQuery(ByVal SQLQuery As String, ByRef objcn As SqlConnection, Optional ByVal callingFunction As String = "") As Boolean
