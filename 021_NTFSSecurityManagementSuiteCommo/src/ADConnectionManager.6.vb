@@ -224,7 +224,7 @@ Partial Public Class ADConnectionManager
                 Case "enumerate"
                     GetADComputersInDomain(UserName, Password, LocalBinding, ATree, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
                 Case "enumerateCombo"
-                    GetADComputersInDomainForCombo(UserName, Password, LocalBinding, ANodeDomainName, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot, True)
+                    GetADComputersInDomainForCombo(StrEnumerationTarget, UserName, Password, LocalBinding, ANodeDomainName, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
                 Case "enumerateex"
                     GetADComputersInDomainsEx(UserName, Password, LocalBinding, ATree, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
                 Case "AllDomains"

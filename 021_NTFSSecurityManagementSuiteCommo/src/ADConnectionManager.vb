@@ -590,8 +590,9 @@ Partial Public Class ADConnectionManager
     End Sub
     Public Shared Sub ShowStatusEnumerationCombo(ByVal strDCName As String, ByVal id As String, ByVal stUserName As String, ByVal stPassword As String, ByVal blLocalBinding As Boolean, ByRef cboRefenceCombo As ComboBox, ByRef strANodeDomain As String, ByRef blABWithSelectedPicture As Boolean, ByRef stAStr_SelPict As String, Optional ByRef stAStr_DomainName As String = "", Optional ByRef blABWithRoot As Boolean = True)
         ' Same as ShowStatusEnumeration but targets a combo box and a domain name instead of a
-        ' tree node; strDCName is not used here.
+        ' tree node, enumerating through the given domain controller.
         Try
+            StrEnumerationTarget = strDCName
             CommonEventid = id
             UserName = stUserName
             Password = stPassword

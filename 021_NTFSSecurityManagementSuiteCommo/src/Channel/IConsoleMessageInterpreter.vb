@@ -13,7 +13,7 @@ Public Enum ConsoleMessageInterpreterSupportedMethods
     Repair = 5
 End Enum
 Public Enum ConsoleMessageInterpreterSupportedAreas
-    ServiceOperations = 1
-    ServiceInstallations = 2
+    Service = 1
+    Installer = 2
 End Enum
 End Namespace

@@ -25,10 +25,10 @@ End Interface
 ''' Values start at 1, so an unassigned variable (0) names no action.
 ''' </summary>
 Public Enum WindowServiceAction
-    StartService = 1
-    StopService = 2
-    PauseService = 3
-    ResumeService = 4
-    RestartService = 5
+    Start = 1
+    [Stop] = 2
+    Pause = 3
+    [Resume] = 4
+    Restart = 5
 End Enum
 End Namespace
