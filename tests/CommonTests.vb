@@ -1,0 +1,78 @@
+Imports System.Data
+Imports System.IO
+Imports NTFSSecurityManagementSuiteCommon
+Imports Xunit
+
+' Tests of the common library (021) through its own code. The data folder is a temporary one,
+' named by the configuration file the program reads (ProductConfiguration under CommonAppDataPath).
+Public Class CommonTests
+
+    Private ReadOnly mDataFolder As String
+
+    Public Sub New()
+        Dim strRoot As String = Path.Combine(Path.GetTempPath(), "CommonTests-" & Guid.NewGuid().ToString("N"))
+        mDataFolder = Path.Combine(strRoot, "Pelvera NTFS Security Management Suite")
+        Directory.CreateDirectory(Path.Combine(mDataFolder, "Settings"))
+        mGlob.CommonAppDataPath = strRoot
+        mGlob.CommonApplicationPath = Nothing
+        ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = mDataFolder
+        ProductConfiguration.ConfigurationManager.Serialize()
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseSettingsWrittenAreReadBackAtStart()
+        ProfileManagment.AddProfile("sa", "secret")
+        mGlob.CheckandCreateDatabaseSettings(Path.Combine(mGlob.CurrentPath("Settings", True), mGlob.SQL_SERVER_SETTINGS), "SQL", False, "127.0.0.1", "sa", 1, True)
+
+        Assert.True(File.Exists(Path.Combine(mDataFolder, "Settings", "SQLServerDetails.xml")))
+        Assert.True(Utilities.IsDataBaseSettingsAvailable())
+        Assert.Equal(CInt(mGlob.backendDatabase.SQLServer), ADConnectionManager.BackEndDatabase)
+        Assert.Equal("127.0.0.1", ADConnectionManager.SQLServerName)
+        Assert.Equal(CInt(mGlob.AuthenticationMode.SQLAuthentication), ADConnectionManager.CurrentAuthMode)
+        Assert.Equal("secret", ADConnectionManager.SQLServerUserPassword)
+        Assert.Equal(mGlob.SQLDatabaseCreation.MultipleDB, ADConnectionManager.SQLDatabaseCreation)
+        Assert.Equal(1, ADConnectionManager.EnumerationMode)
+    End Sub
+
+    <Fact>
+    Public Sub EvaluationCountsFromTheFirstRunAndExpires()
+        mGlob.CheckEval(False, "NTFS Security Auditor", "4.1.0")
+        Assert.Equal(mGlob.FENNODEXEvalType.Evaluation, mGlob.gFennodexEvalType)
+        Assert.False(mGlob.GB_FullVersion)
+        Assert.Equal(1, CInt(mGlob.giNthEvalDay))
+        Assert.False(mGlob.gblnEvalExpired)
+
+        File.WriteAllText(Path.Combine(mDataFolder, "FirstRun.lic"), Date.Today.AddDays(-(mGlob.giMaxEvalDays + 1)).ToString("yyyy-MM-dd"))
+        mGlob.CheckEval(False, "NTFS Security Auditor", "4.1.0")
+        Assert.True(mGlob.gblnEvalExpired)
+        Assert.Equal("Evaluation", mGlob.gstrAuditorLicenseType)
+    End Sub
+
+    <Fact>
+    Public Sub EvaluationExportsStopAfterTenRows()
+        Dim dtReport As New DataTable
+        dtReport.Columns.Add("Account Name")
+        dtReport.Columns.Add("Permissions")
+        For i As Integer = 1 To 15
+            dtReport.Rows.Add("user" & i, "Full Control")
+        Next
+        Dim strCsv As String = Path.Combine(mDataFolder, "report.csv")
+        Dim objCsv As New CustomCSVExport With {.InputFileName = strCsv}
+        objCsv.StartReportProcessing()
+        objCsv.AppendDataFromDatatable(dtReport)
+        objCsv.EndReportProcessing()
+        Dim strHtml As String = Path.Combine(mDataFolder, "report.html")
+        Dim objHtml As New CustomHTMLExport With {.InputFileName = strHtml}
+        objHtml.StartReportProcessing()
+        objHtml.AppendDataFromDataTable(dtReport)
+        objHtml.EndReportProcessing()
+
+        Dim strCsvText As String = File.ReadAllText(strCsv)
+        Assert.Contains("""user10"",""Full Control""", strCsvText)
+        Assert.DoesNotContain("user11", strCsvText)
+        Dim strHtmlText As String = File.ReadAllText(strHtml)
+        Assert.Contains("user10", strHtmlText)
+        Assert.DoesNotContain("user11", strHtmlText)
+    End Sub
+
+End Class
