@@ -319,7 +319,7 @@ Public Class Audit
                 If status <> ServiceProcess.ServiceControllerStatus.Stopped Then
                     ' True makes the helper wait for the restart, so the result reflects the
                     ' helper's exit code.
-                    If PerformAction(WindowServiceAction.RestartService, True) Then
+                    If PerformAction(WindowServiceAction.Restart, True) Then
                         WriteToLog(Err.Number, "Service Restarted", cstrModuleName, "SynchronizeService")
                     Else
                         WriteToLog(Err.Number, "Service failed to Restart", cstrModuleName, "SynchronizeService")
@@ -366,7 +366,7 @@ Public Class Audit
     Public Function PerformAction(ByVal Action As WindowServiceAction, Optional ByVal IsWaitForAction As Boolean = False) As Boolean Implements IWindowsServiceManager.PerformAction
         ' The service name is quoted because it contains spaces and must reach the helper as one
         ' argument.
-        Return StartConsoleAppForElevatedRights(ConsoleMessageInterpreterSupportedAreas.ServiceOperations, DoubleQuotes("NTFS Listener Service"), ConsoleMessageInterpreterSupportedMethods.PerformAction, Action, IsWaitForAction)
+        Return StartConsoleAppForElevatedRights(ConsoleMessageInterpreterSupportedAreas.Service, DoubleQuotes("NTFS Listener Service"), ConsoleMessageInterpreterSupportedMethods.PerformAction, Action, IsWaitForAction)
     End Function
 
 
@@ -374,7 +374,7 @@ Public Class Audit
     ''' Command is passed through unchanged. The helper's success flag is returned boxed as Object.
     ''' </summary>
     Public Function ExecuteCustomCommand(ByVal Command As Integer) As Object Implements IWindowsServiceManager.ExecuteCustomCommand
-        Return StartConsoleAppForElevatedRights(ConsoleMessageInterpreterSupportedAreas.ServiceOperations, DoubleQuotes("NTFS Listener Service"), ConsoleMessageInterpreterSupportedMethods.ExecuteCustomCommand, Command)
+        Return StartConsoleAppForElevatedRights(ConsoleMessageInterpreterSupportedAreas.Service, DoubleQuotes("NTFS Listener Service"), ConsoleMessageInterpreterSupportedMethods.ExecuteCustomCommand, Command)
     End Function
 
     ''' <summary>
@@ -431,15 +431,15 @@ Public Class Audit
     ''' is True only if the helper exits with code 0.
     ''' </summary>
     Public Shared Function InstallService(ByVal MsiAbsolutePath As String) As Boolean
-        Return StartConsoleAppForElevatedRights(ConsoleMessageInterpreterSupportedAreas.ServiceInstallations, DoubleQuotes(MsiAbsolutePath), ConsoleMessageInterpreterSupportedMethods.Install, Nothing)
+        Return StartConsoleAppForElevatedRights(ConsoleMessageInterpreterSupportedAreas.Installer, DoubleQuotes(MsiAbsolutePath), ConsoleMessageInterpreterSupportedMethods.Install, Nothing)
     End Function
 
     Public Shared Function UnInstallService(ByVal MsiAbsolutePath As String) As Boolean
-        Return StartConsoleAppForElevatedRights(ConsoleMessageInterpreterSupportedAreas.ServiceInstallations, DoubleQuotes(MsiAbsolutePath), ConsoleMessageInterpreterSupportedMethods.UnInstall, Nothing)
+        Return StartConsoleAppForElevatedRights(ConsoleMessageInterpreterSupportedAreas.Installer, DoubleQuotes(MsiAbsolutePath), ConsoleMessageInterpreterSupportedMethods.UnInstall, Nothing)
     End Function
 
     Public Shared Function RepairService(ByVal MsiAbsolutePath As String) As Boolean
-        Return StartConsoleAppForElevatedRights(ConsoleMessageInterpreterSupportedAreas.ServiceInstallations, DoubleQuotes(MsiAbsolutePath), ConsoleMessageInterpreterSupportedMethods.Repair, Nothing)
+        Return StartConsoleAppForElevatedRights(ConsoleMessageInterpreterSupportedAreas.Installer, DoubleQuotes(MsiAbsolutePath), ConsoleMessageInterpreterSupportedMethods.Repair, Nothing)
     End Function
 
     ''' <summary>
@@ -482,7 +482,7 @@ Public Class Audit
             ' exception is logged and gives True.
             If NTFSChangeAuditorUtility.WindowsService.IsExists("NTFS Listener Service") Then
                 If NTFSChangeAuditorUtility.WindowsService.IsRunning("NTFS Listener Service") Then
-                    Return StartConsoleAppForElevatedRights(ConsoleMessageInterpreterSupportedAreas.ServiceOperations, DoubleQuotes("NTFS Listener Service"), ConsoleMessageInterpreterSupportedMethods.PerformAction, WindowServiceAction.StopService, True)
+                    Return StartConsoleAppForElevatedRights(ConsoleMessageInterpreterSupportedAreas.Service, DoubleQuotes("NTFS Listener Service"), ConsoleMessageInterpreterSupportedMethods.PerformAction, WindowServiceAction.Stop, True)
                 End If
                 Return True
             End If

@@ -37,10 +37,10 @@ Public Class ConsoleMessageParserActor
 
         Select Case oArea
 
-            Case ConsoleMessageInterpreterSupportedAreas.ServiceOperations
+            Case ConsoleMessageInterpreterSupportedAreas.Service
                 Return OperateInstalledWindowsService()
 
-            ' Areas other than ServiceOperations do nothing and report False.
+            ' Areas other than Service do nothing and report False.
             Case Else
                 Return False
 
