@@ -359,12 +359,11 @@ namespace NTFSChangeAuditorUtility
         bool IsPingable()
         {
             On_Subscription_Status(this, new CustomSubscriptionStatusArgs(_hostName, "Pinging ..."));
-            if (mGlob.IsComputerReachable(_hostName, _isHostNotReachable))
+            if (ADConnectionManager.IsComputerAvailable(_hostName))
                 return true;
             else
             {
-                // Only the first unreachable result is logged; the flag is also passed to the
-                // reachability check.
+                // Only the first unreachable result is logged.
                 if (!_isHostNotReachable)
                 {
                     mGlob.WriteToLog(0, string.Format("Hostname {0} is not reachable at {1}.", _hostName, DateTime.Now.ToString()), CLS_NAME, "IsReachable");
