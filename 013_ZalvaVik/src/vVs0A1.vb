@@ -59,13 +59,16 @@ Public Class vVs0A1
         End If
     End Function
 
-    ''' <summary>Opens the About dialog for the evaluation kept under licenseDataFolder.</summary>
+    ''' <summary>
+    ''' Opens the About dialog on the evaluation record EvalValidation keeps (under the CmpnyName
+    ''' folder, or under licenseDataFolder when none was given).
+    ''' </summary>
     Public Function ShowDialog(ByVal owner As IWin32Window, ByVal isModuleSpecific As Boolean, ByVal image As Object, ByVal programFolder As String,
                                ByVal licenseDataFolder As String, ByVal applicationDataFolder As String, ByVal appFolderName As String, ByVal isShowToolTip As Boolean,
                                ByVal updateAppFolder As VerifyLicense.UpdateApplicationFolder, ByVal licenseActivated As VerifyLicense.LicenseActivated,
                                ByVal upgradeNow As VerifyLicense.UpgradeNow) As DialogResult
         ' licenseActivated is never called: activation always refuses.
-        Dim oLic As New VerifyLicense(licenseDataFolder)
+        Dim oLic As New VerifyLicense(IIf(mCompanyPath = "", licenseDataFolder, mCompanyPath))
         For Each item As KeyValuePair(Of String, String) In mModuleVersionList
             oLic.Subproducts.Add(item.Key, item.Value)
         Next
