@@ -359,13 +359,13 @@ Module Common
                     If lstQuery.Count <> 0 Then
 
                         For Each Query As String In lstQuery
-                            objReportExporter.ScheduleReportExportMDB(objExcel, strMDBFileName, Query, IsHighlightNeeded, ItemstoHighlightwithColor, Columnkey, PermissionstoHighlight, AccounttoHighlight, Nothing, IsCompareACLs, ItemstoHighlightwithBackColor, ColumnName, IsGridGrouping)
+                            objReportExporter.ScheduleReportExportMDB(objExcel, strMDBFileName, Query, IsHighlightNeeded, ItemstoHighlightwithColor, Columnkey, ItemstoHiglight, PermissionstoHighlight, AccounttoHighlight, IsCompareACLs, ItemstoHighlightwithBackColor, ColumnName, IsGridGrouping)
                         Next
                     Else
-                        objReportExporter.ScheduleReportExportMDB(objExcel, strMDBFileName, strExportQuery, IsHighlightNeeded, ItemstoHighlightwithColor, Columnkey, PermissionstoHighlight, AccounttoHighlight, Nothing, IsCompareACLs, ItemstoHighlightwithBackColor, ColumnName, IsGridGrouping)
+                        objReportExporter.ScheduleReportExportMDB(objExcel, strMDBFileName, strExportQuery, IsHighlightNeeded, ItemstoHighlightwithColor, Columnkey, ItemstoHiglight, PermissionstoHighlight, AccounttoHighlight, IsCompareACLs, ItemstoHighlightwithBackColor, ColumnName, IsGridGrouping)
                     End If
                 Else
-                    objReportExporter.ScheduleReportExportMDB(objExcel, strMDBFileName, strExportQuery, IsHighlightNeeded, ItemstoHighlightwithColor, Columnkey, PermissionstoHighlight, AccounttoHighlight, Nothing, IsCompareACLs, ItemstoHighlightwithBackColor, ColumnName, IsGridGrouping)
+                    objReportExporter.ScheduleReportExportMDB(objExcel, strMDBFileName, strExportQuery, IsHighlightNeeded, ItemstoHighlightwithColor, Columnkey, ItemstoHiglight, PermissionstoHighlight, AccounttoHighlight, IsCompareACLs, ItemstoHighlightwithBackColor, ColumnName, IsGridGrouping)
                 End If
             Catch ex As Exception
                 WriteToLogFile(C_MODULE, "ShowReportViewerInNonInteractiveMode", ex.Message, strErrorLogFileName)
@@ -424,13 +424,13 @@ Module Common
                         If lstQuery.Count <> 0 Then
 
                             For Each Query As String In lstQuery
-                                objReportExporter.ScheduleReportExportMDB(objExcel, MDBFileName, Query, IsHighlightNeeded, ItemstoHighlightwithColor, Columnkey, PermissionstoHighlight, AccounttoHighlight, Nothing, IsCompareACLs, ItemstoHighlightwithBackColor, ColumnName, IsGridGrouping)
+                                objReportExporter.ScheduleReportExportMDB(objExcel, MDBFileName, Query, IsHighlightNeeded, ItemstoHighlightwithColor, Columnkey, ItemstoHiglight, PermissionstoHighlight, AccounttoHighlight, IsCompareACLs, ItemstoHighlightwithBackColor, ColumnName, IsGridGrouping)
                             Next
                         Else
-                            objReportExporter.ScheduleReportExportMDB(objExcel, MDBFileName, strExportQuery, IsHighlightNeeded, ItemstoHighlightwithColor, Columnkey, PermissionstoHighlight, AccounttoHighlight, Nothing, IsCompareACLs, ItemstoHighlightwithBackColor, ColumnName, IsGridGrouping)
+                            objReportExporter.ScheduleReportExportMDB(objExcel, MDBFileName, strExportQuery, IsHighlightNeeded, ItemstoHighlightwithColor, Columnkey, ItemstoHiglight, PermissionstoHighlight, AccounttoHighlight, IsCompareACLs, ItemstoHighlightwithBackColor, ColumnName, IsGridGrouping)
                         End If
                     Else
-                        objReportExporter.ScheduleReportExportMDB(objExcel, MDBFileName, strExportQuery, IsHighlightNeeded, ItemstoHighlightwithColor, Columnkey, PermissionstoHighlight, AccounttoHighlight, Nothing, IsCompareACLs, ItemstoHighlightwithBackColor, ColumnName, IsGridGrouping)
+                        objReportExporter.ScheduleReportExportMDB(objExcel, MDBFileName, strExportQuery, IsHighlightNeeded, ItemstoHighlightwithColor, Columnkey, ItemstoHiglight, PermissionstoHighlight, AccounttoHighlight, IsCompareACLs, ItemstoHighlightwithBackColor, ColumnName, IsGridGrouping)
                     End If
                 Next
             Catch ex As Exception
@@ -495,12 +495,12 @@ Module Common
             Dim Collist As New List(Of String)
 
             Dim SQLFields As Integer = 0
-            ' CurrentAuthMode 1 selects a SQL Server login from mGlob. Any other value uses
+            ' CurrentAuthMode 1 selects a SQL Server login from ADConnectionManager. Any other value uses
             ' Windows integrated security.
-            If mGlob.CurrentAuthMode = 1 Then
-                strconnectionString = "Data Source=" & mGlob.strSQLServerName & ";Initial Catalog=" & strDataBaseName & ";User ID=" & mGlob.strSQLServerUserName & ";Password=" & mGlob.strSQLServerUserPassword
+            If ADConnectionManager.CurrentAuthMode = 1 Then
+                strconnectionString = "Data Source=" & ADConnectionManager.SQLServerName & ";Initial Catalog=" & strDataBaseName & ";User ID=" & ADConnectionManager.SQLServerUserName & ";Password=" & ADConnectionManager.SQLServerUserPassword
             Else
-                strconnectionString = "Data Source=" & mGlob.strSQLServerName & ";Initial Catalog=" & strDataBaseName & ";Integrated Security=SSPI"
+                strconnectionString = "Data Source=" & ADConnectionManager.SQLServerName & ";Initial Catalog=" & strDataBaseName & ";Integrated Security=SSPI"
 
             End If
             mySqlConnection = New SqlConnection(strconnectionString)
