@@ -211,6 +211,21 @@ Partial Public Module mGlob
         Return False
     End Function
 
+    ''' <summary>Runs a statement on an open Access (OLE DB) connection; False when it fails.</summary>
+    Public Function ExecuteOLEDBQuery(ByVal SQLQuery As String, ByRef objcn As OleDb.OleDbConnection, Optional ByVal callingFunction As String = "") As Boolean
+        Try
+            If objcn IsNot Nothing AndAlso objcn.State = ConnectionState.Open Then
+                Using objcmd As New OleDb.OleDbCommand(SQLQuery, objcn)
+                    objcmd.ExecuteNonQuery()
+                End Using
+                Return True
+            End If
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message & "-" & SQLQuery & "Calling Function-" & callingFunction, LOG_SOURCE_NAME, "ExecuteOLEDBQuery")
+        End Try
+        Return False
+    End Function
+
     ''' <summary>Fills a table from an open SQL connection; Nothing when the query fails.</summary>
     Public Function OpenDataTableWithQuery(ByVal query As String, ByRef objCn As SqlConnection, Optional ByVal callingFunction As String = "") As DataTable
         Dim objdt As New DataTable
