@@ -211,6 +211,15 @@ Partial Public Module mGlob
         Return False
     End Function
 
+    ''' <summary>
+    ''' Base name of the suite's SQL Server database (as 019 DataHandler.SingleSQLDbName names it).
+    ''' The machine suffix for one database per computer is added later by
+    ''' ADConnectionManager.GetSQLDBName, so it is not added here.
+    ''' </summary>
+    Public Function GetDBNameForSQL(ByVal DatabaseCreation As SQLDatabaseCreation) As String
+        Return "PelveraNTFSSecurityManagementSuite"
+    End Function
+
     ''' <summary>Runs a statement on an open Access (OLE DB) connection; False when it fails.</summary>
     Public Function ExecuteOLEDBQuery(ByVal SQLQuery As String, ByRef objcn As OleDb.OleDbConnection, Optional ByVal callingFunction As String = "") As Boolean
         Try
