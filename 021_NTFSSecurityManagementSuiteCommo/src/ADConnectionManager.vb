@@ -190,7 +190,7 @@ Partial Public Class ADConnectionManager
 
     Public Shared Property BackEndDatabase() As Integer
         Get
-            ' Compared with mGlob.DatabaseInUse values to choose between the Access list file and
+            ' Compared with mGlob.backendDatabase values to choose between the Access list file and
             ' SQL Server; any other value opens no connection in the methods below.
             Return IntBackEndDatabase
 
