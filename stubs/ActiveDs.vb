@@ -1,6 +1,6 @@
 Imports System.Runtime.InteropServices
 
-' Stand-in: ' The three ADSI value interfaces of the Active DS type library (activeds.tlb) that
+' Stand-in for the three ADSI value interfaces of the Active DS type library (activeds.tlb) that
 ' ActiveDirectoryObjectParser casts directory values to; the interop assembly is not to be had.
 Namespace Global.ActiveDs
 
