@@ -102,6 +102,14 @@ Namespace ADODB
                 ' as it is; the column must exist, as Jet requires.
                 text = "SELECT " & alter.Groups(2).Value & " FROM " & alter.Groups(1).Value & " LIMIT 0"
             End If
+            Dim add As Match = Regex.Match(text, "^\s*ALTER\s+TABLE\s+(\[[^\]]+\]|\S+)\s+ADD\s+(COLUMN\s+)?", RegexOptions.IgnoreCase)
+            If add.Success Then
+                ' Jet adds several columns in one statement, SQLite one at a time.
+                Dim columns As String() = Regex.Split(text.Substring(add.Length), ",(?![^(]*\))")
+                If columns.Length > 1 Then
+                    text = String.Join(";", Array.ConvertAll(columns, Function(c) "ALTER TABLE " & add.Groups(1).Value & " ADD COLUMN " & c))
+                End If
+            End If
             Using cmd As SqliteCommand = NewCommand(text, values)
                 Try
                     affected = cmd.ExecuteNonQuery()
@@ -125,8 +133,6 @@ Namespace ADODB
     End Class
 
     Public Class Field
-        Implements IConvertible
-
         Private ReadOnly _rs As Recordset
         Private ReadOnly _index As Integer
 
@@ -156,67 +162,6 @@ Namespace ADODB
                 _rs.SetValue(_index, v)
             End Set
         End Property
-
-        ' A field read without .Value (CStr(rs("x")), rs!x & "") converts as its value does.
-        Private Function Conv() As IConvertible
-            Dim v As Object = Value
-            If v Is Nothing OrElse TypeOf v Is DBNull Then Return DBNull.Value
-            Return DirectCast(v, IConvertible)
-        End Function
-        Public Function GetTypeCode() As TypeCode Implements IConvertible.GetTypeCode
-            Return Conv().GetTypeCode()
-        End Function
-        Public Function ToBoolean(p As IFormatProvider) As Boolean Implements IConvertible.ToBoolean
-            Return Conv().ToBoolean(p)
-        End Function
-        Public Function ToByte(p As IFormatProvider) As Byte Implements IConvertible.ToByte
-            Return Conv().ToByte(p)
-        End Function
-        Public Function ToChar(p As IFormatProvider) As Char Implements IConvertible.ToChar
-            Return Conv().ToChar(p)
-        End Function
-        Public Function ToDateTime(p As IFormatProvider) As Date Implements IConvertible.ToDateTime
-            Return Conv().ToDateTime(p)
-        End Function
-        Public Function ToDecimal(p As IFormatProvider) As Decimal Implements IConvertible.ToDecimal
-            Return Conv().ToDecimal(p)
-        End Function
-        Public Function ToDouble(p As IFormatProvider) As Double Implements IConvertible.ToDouble
-            Return Conv().ToDouble(p)
-        End Function
-        Public Function ToInt16(p As IFormatProvider) As Short Implements IConvertible.ToInt16
-            Return Conv().ToInt16(p)
-        End Function
-        Public Function ToInt32(p As IFormatProvider) As Integer Implements IConvertible.ToInt32
-            Return Conv().ToInt32(p)
-        End Function
-        Public Function ToInt64(p As IFormatProvider) As Long Implements IConvertible.ToInt64
-            Return Conv().ToInt64(p)
-        End Function
-        Public Function ToSByte(p As IFormatProvider) As SByte Implements IConvertible.ToSByte
-            Return Conv().ToSByte(p)
-        End Function
-        Public Function ToSingle(p As IFormatProvider) As Single Implements IConvertible.ToSingle
-            Return Conv().ToSingle(p)
-        End Function
-        Public Overloads Function ToString(p As IFormatProvider) As String Implements IConvertible.ToString
-            Return Conv().ToString(p)
-        End Function
-        Public Function ToType(t As System.Type, p As IFormatProvider) As Object Implements IConvertible.ToType
-            Return Conv().ToType(t, p)
-        End Function
-        Public Function ToUInt16(p As IFormatProvider) As UShort Implements IConvertible.ToUInt16
-            Return Conv().ToUInt16(p)
-        End Function
-        Public Function ToUInt32(p As IFormatProvider) As UInteger Implements IConvertible.ToUInt32
-            Return Conv().ToUInt32(p)
-        End Function
-        Public Function ToUInt64(p As IFormatProvider) As ULong Implements IConvertible.ToUInt64
-            Return Conv().ToUInt64(p)
-        End Function
-        Public Overrides Function ToString() As String
-            Return Convert.ToString(Value, CultureInfo.CurrentCulture)
-        End Function
     End Class
 
     Public Class Fields
@@ -608,12 +553,23 @@ Namespace ADODB
             If source Is Nothing AndAlso connectionString.IndexOf("="c) < 0 Then source = connectionString.Trim()
             If provider.StartsWith("Microsoft.Jet.OLEDB", StringComparison.OrdinalIgnoreCase) Then
                 If String.IsNullOrEmpty(source) Then Throw Fail(E_FAIL, "Could not find file ''.")
-                Return source.Replace("\"c, "/"c)
+                Return OnDisk(source.Replace("\"c, "/"c))
             End If
             If provider.StartsWith("SQLOLEDB", StringComparison.OrdinalIgnoreCase) OrElse provider.StartsWith("SQLNCLI", StringComparison.OrdinalIgnoreCase) Then
                 Throw Fail(E_FAIL, "[DBNETLIB][ConnectionOpen (Connect()).]SQL Server does not exist or access denied.")
             End If
             Throw Fail(E_FAIL, "[Microsoft][ODBC Driver Manager] Data source name not found and no default driver specified")
+        End Function
+
+        ''' <summary>The file as named on disk: Windows file names ignore case.</summary>
+        Private Function OnDisk(ByVal path As String) As String
+            Dim dir As String = IO.Path.GetDirectoryName(path)
+            If String.IsNullOrEmpty(dir) OrElse Not IO.Directory.Exists(dir) Then Return path
+            Dim name As String = IO.Path.GetFileName(path)
+            Dim files As String() = IO.Directory.GetFiles(dir)
+            If Array.Exists(files, Function(f) IO.Path.GetFileName(f) = name) Then Return path
+            Dim found As String = Array.Find(files, Function(f) String.Equals(IO.Path.GetFileName(f), name, StringComparison.OrdinalIgnoreCase))
+            Return If(found, path)
         End Function
 
         Friend Function IsSelect(ByVal sql As String) As Boolean
@@ -660,7 +616,7 @@ Namespace ADODB
         Private Function TranslateCode(ByVal code As String, ByVal ddl As Boolean) As String
             If code.Length = 0 Then Return code
             Const opt As RegexOptions = RegexOptions.IgnoreCase
-            code = Regex.Replace(code, "#([^#]+)#", Function(m) "'" & Date.Parse(m.Groups(1).Value, CultureInfo.InvariantCulture).ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture) & "'")
+            code = Regex.Replace(code, "#([^#]+)#", AddressOf DateLiteral)
             code = code.Replace("&", "||")
             code = Regex.Replace(code, "\bLCase\s*\(", "lower(", opt)
             code = Regex.Replace(code, "\bUCase\s*\(", "upper(", opt)
@@ -674,6 +630,14 @@ Namespace ADODB
                 code = Regex.Replace(code, "\b(LONGTEXT|TEXT\(\d+\))", "$1 COLLATE NOCASE", opt)
             End If
             Return code
+        End Function
+
+        Private Function DateLiteral(ByVal m As Match) As String
+            Dim d As Date
+            If Not Date.TryParse(m.Groups(1).Value, CultureInfo.InvariantCulture, DateTimeStyles.None, d) Then
+                Throw Fail(ERRORS_IN_COMMAND, "Syntax error in date in query expression '" & m.Value & "'.")
+            End If
+            Return "'" & d.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture) & "'"
         End Function
 
         ''' <summary>The ADO DataTypeEnum value for a declared Jet column type; 0 for an expression.</summary>
