@@ -70,6 +70,7 @@ Namespace ADODB
         End Property
 
         Public Sub Open(Optional ByVal ConnectionString As String = "", Optional ByVal UserID As String = "", Optional ByVal Password As String = "", Optional ByVal Options As Integer = -1)
+            If Db IsNot Nothing Then Throw Fail(&H800A0E79, "Operation is not allowed when the object is open.")
             If ConnectionString <> "" Then Me.ConnectionString = ConnectionString
             Dim path As String = JetSql.DataSourcePath(Me.ConnectionString, Provider)
             If Not IO.File.Exists(path) Then Throw Fail(E_FAIL, "Could not find file '" & path & "'.")
@@ -133,6 +134,8 @@ Namespace ADODB
     End Class
 
     Public Class Field
+        Implements ADOR.Field
+
         Private ReadOnly _rs As Recordset
         Private ReadOnly _index As Integer
 
@@ -141,7 +144,7 @@ Namespace ADODB
             _index = index
         End Sub
 
-        Public ReadOnly Property Name As String
+        Public ReadOnly Property Name As String Implements ADOR.Field.Name
             Get
                 Return _rs.Names(_index)
             End Get
@@ -154,7 +157,7 @@ Namespace ADODB
             End Get
         End Property
 
-        Public Property Value As Object
+        Public Property Value As Object Implements ADOR.Field.Value
             Get
                 Return _rs.GetValue(_index)
             End Get
@@ -165,7 +168,7 @@ Namespace ADODB
     End Class
 
     Public Class Fields
-        Implements IEnumerable
+        Implements ADOR.Fields
 
         Private ReadOnly _rs As Recordset
 
@@ -173,7 +176,7 @@ Namespace ADODB
             _rs = rs
         End Sub
 
-        Public ReadOnly Property Count As Integer
+        Public ReadOnly Property Count As Integer Implements ADOR.Fields.Count
             Get
                 Return _rs.Names.Count
             End Get
@@ -186,6 +189,12 @@ Namespace ADODB
             Set(ByVal v As Object)
                 _rs.SetValue(_rs.IndexOf(Index), v)
             End Set
+        End Property
+
+        Private ReadOnly Property FieldItem(ByVal Index As Object) As ADOR.Field Implements ADOR.Fields.Item
+            Get
+                Return New Field(_rs, _rs.IndexOf(Index))
+            End Get
         End Property
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
@@ -202,6 +211,8 @@ Namespace ADODB
     ''' updatable: AddNew/Update/Delete write back to that table by rowid.
     ''' </summary>
     Public Class Recordset
+        Implements ADOR.Recordset
+
         Public Property CursorType As Integer = CursorTypeEnum.adOpenForwardOnly
         Public Property LockType As Integer = LockTypeEnum.adLockReadOnly
         Public Property CursorLocation As Integer = CursorLocationEnum.adUseServer
@@ -309,7 +320,7 @@ Namespace ADODB
             End If
         End Sub
 
-        Public ReadOnly Property EOF As Boolean
+        Public ReadOnly Property EOF As Boolean Implements ADOR.Recordset.EOF
             Get
                 CheckOpen()
                 Return _pos >= _rows.Count
@@ -338,6 +349,12 @@ Namespace ADODB
             End Get
         End Property
 
+        Private ReadOnly Property RecordsetFields As ADOR.Fields Implements ADOR.Recordset.Fields
+            Get
+                Return New Fields(Me)
+            End Get
+        End Property
+
         ''' <summary>rs("col") gives the Field; rs("col") = value sets its value.</summary>
         Default Public Property Item(ByVal Index As Object) As Object
             Get
@@ -348,7 +365,7 @@ Namespace ADODB
             End Set
         End Property
 
-        Public Sub MoveNext()
+        Public Sub MoveNext() Implements ADOR.Recordset.MoveNext
             CheckOpen()
             If _edit IsNot Nothing Then Update()
             If _deleted Then
