@@ -1,0 +1,64 @@
+Option Strict Off
+
+Imports NTFSSecurityManagementSuiteCommon
+Imports Xunit
+
+' The local Jet database as the program reaches it: 021's mGlob helpers over the ADODB/ADOX
+' stand-in (stubs/), late-bound through CreateObject.
+Public Class StubsTests
+    Private Shared Function NewDatabase() As String
+        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
+        IO.Directory.CreateDirectory(dir)
+        ' The program joins its folder and file with a backslash (mGlob.CurrentPath).
+        Dim path As String = dir & "\Test.mdb"
+        ' Created as StartupModule.CheckMDAC creates its test database.
+        Dim lCat As Object = CreateObject("ADOX.Catalog")
+        lCat.Create("Provider=Microsoft.Jet.OLEDB.4.0;Data Source =" & path)
+        Return path
+    End Function
+
+    <Fact>
+    Public Sub LocalDatabase_RowsWrittenAreReadBack()
+        Dim path As String = NewDatabase()
+        Dim lConn As Object = CreateObject("ADODB.Connection")
+        Assert.True(mGlob.OpenConnection(lConn, path))
+        lConn.Execute("Create table [test table] ([field one] text(12), [field two] integer, [field three] logical, [field four] Memo)")
+        lConn.Execute("insert into [test table] values ('one', 2, true,'Test')")
+
+        Dim rs As Object = Nothing
+        Assert.True(mGlob.OpenRecordSet(rs, "SELECT * FROM [test table] WHERE 1=2", lConn, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic, mGlob.CursorLocationEnum.adUseClient))
+        rs.AddNew()
+        rs("field one") = "Two"
+        rs("field two") = 3
+        rs.Update()
+        mGlob.CloseRecordset(rs)
+        mGlob.CloseConnection(lConn)
+
+        Assert.Equal(2, mGlob.GetRecordCount("[test table]", path, ""))
+        Assert.True(mGlob.HasData("Select * from [test table] where lcase([field one]) = 'two' and [field two] = 3", path))
+        Assert.True(mGlob.Zap("[test table]", path, "[field one] = 'one'"))
+        Assert.Equal(1, mGlob.GetRecordCount("[test table]", path, ""))
+    End Sub
+
+    <Fact>
+    Public Sub MissingDatabase_OpenConnectionFails()
+        Dim lConn As Object = CreateObject("ADODB.Connection")
+        Assert.False(mGlob.OpenConnection(lConn, IO.Path.GetTempPath() & "\missing-" & IO.Path.GetRandomFileName() & ".mdb"))
+    End Sub
+
+    <Fact>
+    Public Sub SqlServerBackEnd_OpenFailsWithoutServer()
+        Dim backEnd As Integer = ADConnectionManager.BackEndDatabase
+        Dim server As String = ADConnectionManager.SQLServerName
+        Try
+            ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
+            ADConnectionManager.SQLServerName = "127.0.0.1"
+            Dim cn As Object = Nothing
+            Assert.False(mGlob.OpenDBConnectionEx(cn, "Security"))
+            Assert.Equal(0, cn.State)
+        Finally
+            ADConnectionManager.BackEndDatabase = backEnd
+            ADConnectionManager.SQLServerName = server
+        End Try
+    End Sub
+End Class
