@@ -640,9 +640,9 @@ Namespace ADODB
             code = Regex.Replace(code, "\bNow\s*\(\s*\)", "datetime('now','localtime')", opt)
             If ddl Then
                 code = Regex.Replace(code, "\b(COUNTER|AUTOINCREMENT)(\s*\(\s*\d+\s*,\s*\d+\s*\))?(\s+PRIMARY\s+KEY)?", "INTEGER PRIMARY KEY AUTOINCREMENT", opt)
-                code = Regex.Replace(code, "\b(MEMO|NOTE|LONGCHAR)\b", "LONGTEXT", opt)
+                code = Regex.Replace(code, "\bMEMO\b", "LONGTEXT", opt)
                 code = Regex.Replace(code, "\bTEXT\b(?!\s*\()", "LONGTEXT", opt)
-                code = Regex.Replace(code, "\b(TEXT|VARCHAR|CHAR|STRING)\s*(\(\s*\d+\s*\))", "TEXT$2", opt)
+                code = Regex.Replace(code, "\b(TEXT|VARCHAR|CHAR|STRING)\s*\(\s*(\d+)\s*\)", "TEXT($2)", opt)
                 ' Jet compares text without regard to case.
                 code = Regex.Replace(code, "\b(LONGTEXT|TEXT\(\d+\))", "$1 COLLATE NOCASE", opt)
             End If
