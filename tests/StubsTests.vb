@@ -41,6 +41,28 @@ Public Class StubsTests
     End Sub
 
     <Fact>
+    Public Sub Recordset_ExportsToCsvAsAdorRecordsetWithEvaluationCap()
+        Dim path As String = NewDatabase()
+        Dim cn As Object = CreateObject("ADODB.Connection")
+        Assert.True(mGlob.OpenConnection(cn, path))
+        cn.Execute("Create Table [tblAccounts] ([Account Name] Text(50), [Account Type] Text(20))")
+        For i As Integer = 1 To 12
+            cn.Execute("Insert into [tblAccounts] values ('user" & i & "', 'User')")
+        Next
+        Dim rs As Object = Nothing
+        Assert.True(mGlob.OpenRecordSet(rs, "Select * from [tblAccounts]", cn, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient))
+
+        Dim csv As New CustomCSVExport() With {.InputFileName = IO.Path.ChangeExtension(path.Replace("\", "/"), ".csv")}
+        csv.AppendRecordSet(rs, False, Nothing, Nothing, Nothing)
+        mGlob.CloseConnection(cn)
+
+        Dim lines As String() = IO.File.ReadAllLines(csv.InputFileName)
+        Assert.Equal("""Account Name"",Account Type (Status)", lines(0))
+        Assert.Equal("""user1"",""User""", lines(1))
+        Assert.Equal(11, lines.Length)
+    End Sub
+
+    <Fact>
     Public Sub MissingDatabase_OpenConnectionFails()
         Dim lConn As Object = CreateObject("ADODB.Connection")
         Assert.False(mGlob.OpenConnection(lConn, IO.Path.GetTempPath() & "\missing-" & IO.Path.GetRandomFileName() & ".mdb"))
