@@ -268,7 +268,7 @@ Namespace ADODB
             If m.Success AndAlso Not Regex.IsMatch(m.Groups("list").Value & m.Groups("rest").Value, "\b(GROUP\s+BY|UNION|COUNT|SUM|MAX|MIN|AVG)\b", RegexOptions.IgnoreCase) Then
                 _table = m.Groups("table").Value
                 _selectList = m.Groups("list").Value
-                text = "SELECT _rowid_ AS [__rowid__], " & text.Substring(text.IndexOf(_selectList, StringComparison.Ordinal))
+                text = "SELECT _rowid_ AS [__rowid__], " & text.Substring(m.Groups("list").Index)
             End If
             Names.Clear()
             Types.Clear()
