@@ -138,6 +138,20 @@ Public Class ChangeAuditorTests
 
     <Fact>
     Public Sub ConsoleLoggedInToTheStartedServiceHearsFromIt()
+        ' Mono's WCF dispatcher leaves a completed TransactionScope on the pool threads it used
+        ' (thread statics), which breaks later SQLite opens, so the round trip runs in its own
+        ' application domain.
+        Dim objDomain As AppDomain = AppDomain.CreateDomain("MonitorService", Nothing, AppDomain.CurrentDomain.SetupInformation)
+        Try
+            objDomain.DoCallBack(AddressOf LoginToTheStartedService)
+            Assert.Equal("Started Processing..." & vbCrLf, CStr(objDomain.GetData("Message")))
+        Finally
+            AppDomain.Unload(objDomain)
+        End Try
+    End Sub
+
+    Private Shared Sub LoginToTheStartedService()
+        Dim objTest As New ChangeAuditorTests()
         Dim objProbe As New TcpListener(IPAddress.Loopback, 0)
         objProbe.Start()
         Dim iPort As Integer = CType(objProbe.LocalEndpoint, IPEndPoint).Port
@@ -153,8 +167,7 @@ Public Class ChangeAuditorTests
             Dim objFactory As New DuplexChannelFactory(Of IMonitorService)(New InstanceContext(objCallback), New NetTcpBinding(SecurityMode.None), New EndpointAddress(String.Format("net.tcp://localhost:{0}/MonitorService", iPort)))
             Dim objMonitor As IMonitorService = objFactory.CreateChannel()
             objMonitor.Login()
-            Assert.True(objCallback.Received.WaitOne(10000))
-            Assert.Equal("Started Processing..." & vbCrLf, objCallback.Message)
+            If objCallback.Received.WaitOne(10000) Then AppDomain.CurrentDomain.SetData("Message", objCallback.Message)
             objMonitor.Logout()
             objFactory.Close()
         Finally
