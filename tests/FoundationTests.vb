@@ -28,6 +28,7 @@ Public Class FoundationTests
         objEval.CmpnyName(folder)
         objEval.AppName("NTFS Security Management Suite")
         objEval.AppVersion("4.1")
+        objEval.ModuleVersionList.Add("NTFS Security Auditor", "4.1.3")
         Dim strDay As String = Nothing, strLeft As String = Nothing
         Dim tmr As New Timer With {.Interval = 100}
         AddHandler tmr.Tick, Sub()
