@@ -22,16 +22,21 @@ Public Class CommonTests
     <Fact>
     Public Sub DatabaseSettingsWrittenAreReadBackAtStart()
         ProfileManagment.AddProfile("sa", "secret")
-        mGlob.CheckandCreateDatabaseSettings(Path.Combine(mGlob.CurrentPath("Settings", True), mGlob.SQL_SERVER_SETTINGS), "SQL", False, "127.0.0.1", "sa", 1, True)
-
-        Assert.True(File.Exists(Path.Combine(mDataFolder, "Settings", "SQLServerDetails.xml")))
-        Assert.True(Utilities.IsDataBaseSettingsAvailable())
-        Assert.Equal(CInt(mGlob.backendDatabase.SQLServer), ADConnectionManager.BackEndDatabase)
-        Assert.Equal("127.0.0.1", ADConnectionManager.SQLServerName)
-        Assert.Equal(CInt(mGlob.AuthenticationMode.SQLAuthentication), ADConnectionManager.CurrentAuthMode)
-        Assert.Equal("secret", ADConnectionManager.SQLServerUserPassword)
-        Assert.Equal(mGlob.SQLDatabaseCreation.MultipleDB, ADConnectionManager.SQLDatabaseCreation)
-        Assert.Equal(1, ADConnectionManager.EnumerationMode)
+        Try
+            mGlob.CheckandCreateDatabaseSettings(Path.Combine(mGlob.CurrentPath("Settings", True), mGlob.SQL_SERVER_SETTINGS), "SQL", False, "127.0.0.1", "sa", 1, True)
+    
+            Assert.True(File.Exists(Path.Combine(mDataFolder, "Settings", "SQLServerDetails.xml")))
+            Assert.True(Utilities.IsDataBaseSettingsAvailable())
+            Assert.Equal(CInt(mGlob.backendDatabase.SQLServer), ADConnectionManager.BackEndDatabase)
+            Assert.Equal("127.0.0.1", ADConnectionManager.SQLServerName)
+            Assert.Equal(CInt(mGlob.AuthenticationMode.SQLAuthentication), ADConnectionManager.CurrentAuthMode)
+            Assert.Equal("secret", ADConnectionManager.SQLServerUserPassword)
+            Assert.Equal(mGlob.SQLDatabaseCreation.MultipleDB, ADConnectionManager.SQLDatabaseCreation)
+            Assert.Equal(1, ADConnectionManager.EnumerationMode)
+        Finally
+            ' The back end is process-wide: the other tests work on the local file.
+            ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
+        End Try
     End Sub
 
     <Fact>

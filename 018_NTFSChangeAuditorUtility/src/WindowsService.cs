@@ -88,7 +88,7 @@ namespace NTFSChangeAuditorUtility
         {
             switch (Action)
             {
-                case WindowServiceAction.StartService:
+                case WindowServiceAction.Start:
                     OnActionPerformed("Starting the service");
                     winServiceController.Start();
 
@@ -100,7 +100,7 @@ namespace NTFSChangeAuditorUtility
                     OnActionPerformed("Started");
                     return true;
 
-                case WindowServiceAction.StopService:
+                case WindowServiceAction.Stop:
                     OnActionPerformed("Stopping the service");
                     winServiceController.Stop();
 
@@ -110,7 +110,7 @@ namespace NTFSChangeAuditorUtility
                     OnActionPerformed("Stopped");
                     return true;
 
-                case WindowServiceAction.ResumeService:
+                case WindowServiceAction.Resume:
                     OnActionPerformed("Resuming the service");
                     winServiceController.Continue();
 
@@ -122,7 +122,7 @@ namespace NTFSChangeAuditorUtility
                     OnActionPerformed("Started");
                     return true;
 
-                case WindowServiceAction.PauseService:
+                case WindowServiceAction.Pause:
                     OnActionPerformed("Pausing the service");
                     winServiceController.Pause();
 
@@ -132,13 +132,13 @@ namespace NTFSChangeAuditorUtility
                     OnActionPerformed("Paused");
                     return true;
 
-                case WindowServiceAction.RestartService:
+                case WindowServiceAction.Restart:
                     OnActionPerformed("Restarting the service");
 
                     // Restart always waits for Stopped before issuing Start. Each sub-action
                     // either returns true or throws, so a stop that times out never reaches Start.
-                    if (PerformAction(WindowServiceAction.StopService, true))
-                        return PerformAction(WindowServiceAction.StartService, true);
+                    if (PerformAction(WindowServiceAction.Stop, true))
+                        return PerformAction(WindowServiceAction.Start, true);
                     break;
             }
 
