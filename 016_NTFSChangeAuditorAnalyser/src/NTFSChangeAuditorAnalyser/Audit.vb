@@ -110,6 +110,22 @@ Public Class Audit
         End Try
         StopListeningEvents = False
     End Function
+    ''' <summary>
+    ''' Makes sure the listener tables exist in the current back end, as listening does before it
+    ''' starts (006 runs this before collecting on demand).
+    ''' </summary>
+    Public Sub CheckDataServiceTables()
+        Try
+            If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then
+                CheckForServiceMDBTables(CurrentPath("", True) & "ChangeAuditor.dat")
+            ElseIf ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
+                CheckForServiceTables()
+            End If
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, cstrModuleName, "CheckDataServiceTables")
+        End Try
+    End Sub
+
     Private Sub CheckForServiceTables()
         Dim strComputerNameForAlerts As String
         Dim strComputerNameForTable As String
