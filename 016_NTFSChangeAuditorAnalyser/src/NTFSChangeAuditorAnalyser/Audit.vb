@@ -115,15 +115,11 @@ Public Class Audit
     ''' starts (006 runs this before collecting on demand).
     ''' </summary>
     Public Sub CheckDataServiceTables()
-        Try
-            If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then
-                CheckForServiceMDBTables(CurrentPath("", True) & "ChangeAuditor.dat")
-            ElseIf ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
-                CheckForServiceTables()
-            End If
-        Catch ex As Exception
-            WriteToLog(Err.Number, ex.Message, cstrModuleName, "CheckDataServiceTables")
-        End Try
+        If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then
+            CheckForServiceMDBTables(CurrentPath("", True) & "ChangeAuditor.dat")
+        ElseIf ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
+            CheckForServiceTables()
+        End If
     End Sub
 
     Private Sub CheckForServiceTables()
