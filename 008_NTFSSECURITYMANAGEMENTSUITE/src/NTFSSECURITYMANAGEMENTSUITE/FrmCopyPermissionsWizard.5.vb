@@ -201,13 +201,13 @@ Partial Public Class FrmCopyPermissionsWizard
         Else
             _searchInfo.EnumObjectType = NTFSSecurityManagementSuiteCommon.SearchInfo.enEnumObjectType.ShareEnum
         End If
-        My.Forms.EnterpriseShareForm.gobjReportInfo = _searchInfo
+        My.Forms.frmEnterpriseWithShares.gobjReportInfo = _searchInfo
         ' The form's tree is read before the default instance is set to Nothing, so the next
         ' opening starts with a fresh form.
-        vntObjectEnumerationOptionsDLG = My.Forms.EnterpriseShareForm.ShowDialog
+        vntObjectEnumerationOptionsDLG = My.Forms.frmEnterpriseWithShares.ShowDialog
         If vntObjectEnumerationOptionsDLG = DialogResult.Cancel Then
 
-            My.Forms.EnterpriseShareForm = Nothing
+            My.Forms.frmEnterpriseWithShares = Nothing
             Exit Sub
         End If
 
@@ -220,8 +220,8 @@ Partial Public Class FrmCopyPermissionsWizard
             BoolIsListClear = False
         End If
 
-        CollectSelectedShares(My.Forms.EnterpriseShareForm.tvwEnterprise, False, BoolIsListClear, False)
-        My.Forms.EnterpriseShareForm = Nothing
+        CollectSelectedShares(My.Forms.frmEnterpriseWithShares.tvwEnterprise, False, BoolIsListClear, False)
+        My.Forms.frmEnterpriseWithShares = Nothing
 
         If Not IsInputFromProgram Then
 
@@ -282,7 +282,7 @@ Partial Public Class FrmCopyPermissionsWizard
                     mobjProcessingDialog = New ProgressDialogController
                     mobjProcessingDialog.DialogCaption = "Importing..."
                     mobjProcessingDialog.DataCollectorObject = Me
-                    mobjProcessingDialog.ProgressDialog = My.Forms.frmProgressDialog
+                    mobjProcessingDialog.ProgressDialog = My.Forms.ProgressDialog
                     mobjProcessingDialog.ShowDialog()
 
                 End If
@@ -526,7 +526,7 @@ Errorhandler:
                     mobjProcessingDialog = New ProgressDialogController
                     mobjProcessingDialog.DialogCaption = "Importing..."
                     mobjProcessingDialog.DataCollectorObject = Me
-                    mobjProcessingDialog.ProgressDialog = My.Forms.frmProgressDialog
+                    mobjProcessingDialog.ProgressDialog = My.Forms.ProgressDialog
                     mobjProcessingDialog.ShowDialog()
                     Exit Sub
                 End If

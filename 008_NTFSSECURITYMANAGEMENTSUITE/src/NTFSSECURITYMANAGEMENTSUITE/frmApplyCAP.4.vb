@@ -140,7 +140,7 @@ Archifound:
 
                 mobjProcessingDialog.DialogCaption = "Importing..."
                 mobjProcessingDialog.DataCollectorObject = Me
-                mobjProcessingDialog.ProgressDialog = My.Forms.frmProgressDialog
+                mobjProcessingDialog.ProgressDialog = My.Forms.ProgressDialog
                 mobjProcessingDialog.ShowDialog()
 
             End If

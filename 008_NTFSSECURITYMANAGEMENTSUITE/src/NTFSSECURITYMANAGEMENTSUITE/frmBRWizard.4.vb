@@ -418,13 +418,13 @@ Partial Public Class frmBRWizard
         ' A first child with the "torch" image marks a domain whose computers are not yet loaded.
         ' Expanding fills them in while the status text is shown.
         If (nd.FirstNode.ImageKey = "torch") Then
-            Shell.AppHost.Forms.MainForm.msg.Text = "Searching servers in '" & nd.Text & "' domain..."
+            My.Forms.MainForm.msg.Text = "Searching servers in '" & nd.Text & "' domain..."
 
             DataAccessLayer.DatabaseHelper.FillTreeWithComputersEX(tvwDomServers, nd, False, "unchecked", "", True)
 
             ' Pending messages are processed before the status text is cleared.
             Application.DoEvents()
-            Shell.AppHost.Forms.MainForm.msg.Text = ""
+            My.Forms.MainForm.msg.Text = ""
         End If
     End Sub
 

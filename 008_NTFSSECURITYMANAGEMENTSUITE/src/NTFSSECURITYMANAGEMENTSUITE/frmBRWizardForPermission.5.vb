@@ -109,7 +109,7 @@ Partial Public Class frmBRWizardForPermission
             ' The controller is handed this form as its data collector. Prepare does the import
             ' and closes the dialog.
             mobjProcessingDialog.DataCollectorObject = Me
-            mobjProcessingDialog.ProgressDialog = frmProgressDialog
+            mobjProcessingDialog.ProgressDialog = ProgressDialog
             mobjProcessingDialog.ShowDialog()
         End If
         Exit Sub

@@ -119,7 +119,7 @@ Public Class frmCAPHistory
         Obj = Me
         Call SetDataHandlerforViewReport(Obj, "ViewReport")
         'Below code will help,setDataAvailable to false
-        Shell.AppHost.Forms.MainForm.SetDataAvailable(False)
+        My.Forms.MainForm.SetDataAvailable(False)
     End Sub
     Private Sub frmReportViewer_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ''
@@ -154,7 +154,7 @@ Public Class frmCAPHistory
         Me.FromDatePicker.Value = Date.Now.ToShortDateString
         Me.ToDatePicker.Value = Date.Now.ToShortDateString
         initializedate()
-        SetToolBarButtonsImage(tbrTools, Shell.AppHost.Forms.MainForm.img16by16)
+        SetToolBarButtonsImage(tbrTools, My.Forms.MainForm.img16by16)
         isload = True
         Me.txtStatus.Text = "Loading data..."
         Me.StatusPanel.Visible = False
@@ -162,14 +162,14 @@ Public Class frmCAPHistory
         GI_ActiveWindows = GI_ActiveWindows + 1
 
         'To Manage the Size of the Form according to the Screen Resolution
-        If Shell.AppHost.Forms.MainForm.tmrAction.Enabled = True Then
+        If My.Forms.MainForm.tmrAction.Enabled = True Then
             ' The form takes five sixths of the main window's width and two thirds of its height.
             ' For example, 1200 x 900 gives 1000 x 600.
-            Me.Width = (Shell.AppHost.Forms.MainForm.DisplayRectangle.Width - (Shell.AppHost.Forms.MainForm.DisplayRectangle.Width / 6))
+            Me.Width = (My.Forms.MainForm.DisplayRectangle.Width - (My.Forms.MainForm.DisplayRectangle.Width / 6))
         Else
-            Me.Width = (Shell.AppHost.Forms.MainForm.DisplayRectangle.Width - (Shell.AppHost.Forms.MainForm.DisplayRectangle.Width / 6))
+            Me.Width = (My.Forms.MainForm.DisplayRectangle.Width - (My.Forms.MainForm.DisplayRectangle.Width / 6))
         End If
-        Me.Height = Shell.AppHost.Forms.MainForm.DisplayRectangle.Height - (Shell.AppHost.Forms.MainForm.DisplayRectangle.Height / 3)
+        Me.Height = My.Forms.MainForm.DisplayRectangle.Height - (My.Forms.MainForm.DisplayRectangle.Height / 3)
 
         dgvReportViewer.Focus()
     End Sub
@@ -291,7 +291,7 @@ Err_Handler:
         If e.Button = MouseButtons.Right Then
             dgvReportViewer.Focus()
             SetMenuFor("Grid", 0, 0)
-            dgvReportViewer.ContextMenuStrip = Shell.AppHost.Forms.MainForm.cntMenu
+            dgvReportViewer.ContextMenuStrip = My.Forms.MainForm.cntMenu
             dgvReportViewer.ContextMenuStrip.Show(dgvReportViewer, New Point(e.X, e.Y))
             dgvReportViewer.ContextMenuStrip.Close()
             Exit Sub
@@ -326,8 +326,8 @@ Err_Handler:
 
             Me.Refresh()
             Me.StatusPanel.BringToFront()
-            If Shell.AppHost.Forms.MainForm.WarningLabel.Visible = True Then
-                Shell.AppHost.Forms.MainForm.SetCancelled(False)
+            If My.Forms.MainForm.WarningLabel.Visible = True Then
+                My.Forms.MainForm.SetCancelled(False)
             End If
         Else
             Me.StatusPanel.Visible = False
@@ -497,7 +497,7 @@ Err_Handler:
                 GeneratedLabel.Text = "Generated on: " & ReportDate
 
                 If dgvReportViewer.RowCount >= 1 Then
-                    Shell.AppHost.Forms.MainForm.SetDataAvailable(False)
+                    My.Forms.MainForm.SetDataAvailable(False)
                 End If
 
                 If (dgvReportViewer.RowCount >= 1) Then
@@ -747,8 +747,8 @@ Err_Handler:
         ' Every move re-attaches the form as an MDI child of the main form. If needed, the main
         ' form is first turned into an MDI container.
         If IsNothing(Me.MdiParent) Then
-            Shell.AppHost.Forms.MainForm.IsMdiContainer = True
-            Me.MdiParent = Shell.AppHost.Forms.MainForm
+            My.Forms.MainForm.IsMdiContainer = True
+            Me.MdiParent = My.Forms.MainForm
         End If
         If Me.MdiParent.IsMdiContainer = False Then
             Me.MdiParent.IsMdiContainer = True

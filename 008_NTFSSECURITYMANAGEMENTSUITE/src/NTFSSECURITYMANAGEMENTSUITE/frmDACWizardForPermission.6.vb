@@ -105,7 +105,7 @@ Partial Public Class frmDACWizardForPermission
             mobjProcessingDialog = New ProgressDialogController
             mobjProcessingDialog.DialogCaption = "Importing..."
             mobjProcessingDialog.DataCollectorObject = Me
-            mobjProcessingDialog.ProgressDialog = frmProgressDialog
+            mobjProcessingDialog.ProgressDialog = ProgressDialog
             mobjProcessingDialog.ShowDialog()
         End If
         Exit Sub

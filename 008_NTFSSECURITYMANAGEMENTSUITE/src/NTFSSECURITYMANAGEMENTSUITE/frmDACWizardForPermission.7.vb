@@ -73,14 +73,14 @@ Partial Public Class frmDACWizardForPermission
             _searchInfo.EnumObjectType = CStr(enumObjectSecurityEnumeration.UA_Shares)
         End If
 
-        Global.Shell.AppHost.Forms.frmEnterpriseWithShares.gobjReportInfo = _searchInfo
+        Global.My.Forms.frmEnterpriseWithShares.gobjReportInfo = _searchInfo
         Dim dlgResult As DialogResult
         dlgResult = Nothing
-        dlgResult = Global.Shell.AppHost.Forms.frmEnterpriseWithShares.ShowDialog()
+        dlgResult = Global.My.Forms.frmEnterpriseWithShares.ShowDialog()
         If dlgResult = Windows.Forms.DialogResult.OK Then
-            CollectSelectedShares(Global.Shell.AppHost.Forms.frmEnterpriseWithShares.tvwEnterprise, False, True)
+            CollectSelectedShares(Global.My.Forms.frmEnterpriseWithShares.tvwEnterprise, False, True)
         End If
-        Global.Shell.AppHost.Forms.frmEnterpriseWithShares = Nothing
+        Global.My.Forms.frmEnterpriseWithShares = Nothing
 
         If Not (IsInputFromProgram) Then
             If (_reportSelection.ReportKey = "Report222" Or _reportSelection.ReportKey = "Report223" Or _reportSelection.ReportKey = "Report224" Or _reportSelection.ReportKey = "Report225" Or _reportSelection.ReportKey = "Report226" Or _reportSelection.ReportKey = "Report216" Or _reportSelection.ReportKey = "Report217" Or _reportSelection.ReportKey = "Report218") Then

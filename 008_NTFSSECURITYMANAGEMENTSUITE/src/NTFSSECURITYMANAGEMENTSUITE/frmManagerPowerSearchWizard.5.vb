@@ -139,9 +139,9 @@ Partial Public Class frmManagerPowerSearchWizard
         ' The node needs at least one child, otherwise FirstNode is Nothing. DoEvents lets the
         ' status text paint before it is cleared.
         If m_Node.FirstNode.ImageKey = "torch" Then
-            Global.Shell.AppHost.Forms.MainForm.msg.Text = "Searching servers in '" & m_Node.Text & "' domain..."
+            Global.My.Forms.MainForm.msg.Text = "Searching servers in '" & m_Node.Text & "' domain..."
             Application.DoEvents()
-            Global.Shell.AppHost.Forms.MainForm.msg.Text = ""
+            Global.My.Forms.MainForm.msg.Text = ""
         End If
     End Sub
 
@@ -198,9 +198,9 @@ Partial Public Class frmManagerPowerSearchWizard
         Dim m_Node As TreeNode
         m_Node = e.Node
         If m_Node.FirstNode.ImageKey = "torch" Then
-            Global.Shell.AppHost.Forms.MainForm.msg.Text = "Searching servers in '" & m_Node.Text & "' domain..."
+            Global.My.Forms.MainForm.msg.Text = "Searching servers in '" & m_Node.Text & "' domain..."
             Application.DoEvents()
-            Global.Shell.AppHost.Forms.MainForm.msg.Text = ""
+            Global.My.Forms.MainForm.msg.Text = ""
         End If
     End Sub
 
@@ -278,8 +278,8 @@ Partial Public Class frmManagerPowerSearchWizard
             End If
             folderInfo.SharedFoldersListCollection = _sharedFolderCollection
             folderInfo.SourceSharedFoldersDataGridView = ResultsGrid
-            Global.Shell.AppHost.Forms.frmFolderOptions.gSharedFolderInfo = folderInfo
-            Global.Shell.AppHost.Forms.frmFolderOptions.ShowDialog()
+            Global.My.Forms.frmFolderOptions.gSharedFolderInfo = folderInfo
+            Global.My.Forms.frmFolderOptions.ShowDialog()
             ' Values are read back from folderInfo after the modal dialog closes. When
             ' TraverseFolders is False, the level column returns to "All".
             ResultsGrid.SelectedRows(0).Cells(1).Value = folderInfo.IncludeSubFolders
@@ -291,7 +291,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
             ' The form keeps whatever collection folderInfo holds once the dialog has closed.
             _sharedFolderCollection = folderInfo.SharedFoldersListCollection
-            Global.Shell.AppHost.Forms.frmFolderOptions = Nothing
+            Global.My.Forms.frmFolderOptions = Nothing
 
 
             folderInfo = Nothing
@@ -388,15 +388,15 @@ Partial Public Class frmManagerPowerSearchWizard
         On Error GoTo ErrorHandler
 
         ' The file name is cleared so the previous choice is not offered again.
-        Global.Shell.AppHost.Forms.MainForm.XwLwE.FileName = ""
-        Global.Shell.AppHost.Forms.MainForm.XwLwE.Filter = "Text And CSV Documents (*.txt,*.csv)| *.txt;*.csv"
-        If Global.Shell.AppHost.Forms.MainForm.XwLwE.ShowDialog = Windows.Forms.DialogResult.OK Then
-            _currentReportPath = Global.Shell.AppHost.Forms.MainForm.XwLwE.FileName
+        Global.My.Forms.MainForm.XwLwE.FileName = ""
+        Global.My.Forms.MainForm.XwLwE.Filter = "Text And CSV Documents (*.txt,*.csv)| *.txt;*.csv"
+        If Global.My.Forms.MainForm.XwLwE.ShowDialog = Windows.Forms.DialogResult.OK Then
+            _currentReportPath = Global.My.Forms.MainForm.XwLwE.FileName
             If ReportHelpers.ISEmpty(_currentReportPath) = False Then
                 mobjProcessingDialog = New ProgressDialogController()
                 mobjProcessingDialog.DialogCaption = "Importing..."
                 mobjProcessingDialog.DataCollectorObject = Me
-                mobjProcessingDialog.ProgressDialog = Global.Shell.AppHost.Forms.frmProgressDialog
+                mobjProcessingDialog.ProgressDialog = Global.My.Forms.ProgressDialog
                 mobjProcessingDialog.ShowDialog()
             End If
         Else

@@ -520,8 +520,8 @@ NextReplace:
             If IsNothing(Me.MdiParent) Then
                 ' The main form is made an MDI container before it is assigned as the parent.
                 ' Windows Forms rejects a parent that is not a container.
-                Shell.AppHost.Forms.MainForm.IsMdiContainer = True
-                Me.MdiParent = Shell.AppHost.Forms.MainForm
+                My.Forms.MainForm.IsMdiContainer = True
+                Me.MdiParent = My.Forms.MainForm
             End If
 
             If Not Me.MdiParent.IsMdiContainer Then

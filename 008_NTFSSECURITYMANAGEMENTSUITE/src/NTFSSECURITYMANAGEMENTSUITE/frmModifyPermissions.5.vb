@@ -652,7 +652,7 @@ L0:
         mobjProcessingDialog = New ProcessingDialog
         mobjProcessingDialog.DialogCaption = "Enumerating..."
         mobjProcessingDialog.DataCollectorObject = Me
-        mobjProcessingDialog.ProgressDialog = Global.Shell.AppHost.Forms.frmStatusDialog
+        mobjProcessingDialog.ProgressDialog = Global.My.Forms.frmStatusDialog
         ' ShowDialog is modal, so this returns only after the processing dialog closes.
         mobjProcessingDialog.ShowDialog()
     End Sub

@@ -586,7 +586,7 @@ Partial Public Class frmModifyPermissions
             mobjupdateDialog.DialogCaption = "Importing..."
             ' The progress dialog is given this form as its data collector.
             mobjupdateDialog.DataCollectorObject = Me
-            mobjupdateDialog.ProgressDialog = frmProgressDialog
+            mobjupdateDialog.ProgressDialog = ProgressDialog
             mobjupdateDialog.ShowDialog()
         End If
 

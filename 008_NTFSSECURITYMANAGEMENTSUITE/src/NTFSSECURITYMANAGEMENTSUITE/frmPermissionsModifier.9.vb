@@ -234,7 +234,7 @@ Partial Public Class frmPermissionsModifier
             mobjupdateDialog = New ProgressDialogController
             mobjupdateDialog.DialogCaption = "Importing..."
             mobjupdateDialog.DataCollectorObject = Me
-            mobjupdateDialog.ProgressDialog = My.Forms.frmProgressDialog
+            mobjupdateDialog.ProgressDialog = My.Forms.ProgressDialog
             mobjupdateDialog.ShowDialog()
         Else
             Return

@@ -99,15 +99,15 @@ Partial Public Class frmPowerSearchWizard
             _searchInfo.EnumObjectType = 2
         End If
 
-        Global.Shell.AppHost.Forms.frmEnterpriseWithShares.gobjReportInfo = _searchInfo
-        Global.Shell.AppHost.Forms.frmEnterpriseWithShares.blnNotEnumerateShare = True
+        Global.My.Forms.frmEnterpriseWithShares.gobjReportInfo = _searchInfo
+        Global.My.Forms.frmEnterpriseWithShares.blnNotEnumerateShare = True
         Dim blnResult2 As DialogResult
         blnResult2 = New DialogResult
-        blnResult2 = Global.Shell.AppHost.Forms.frmEnterpriseWithShares.ShowDialog
+        blnResult2 = Global.My.Forms.frmEnterpriseWithShares.ShowDialog
         If blnResult2 = DialogResult.OK Then
-            CollectSelectedShares(Global.Shell.AppHost.Forms.frmEnterpriseWithShares.tvwEnterprise, False, True)
+            CollectSelectedShares(Global.My.Forms.frmEnterpriseWithShares.tvwEnterprise, False, True)
         End If
-        Global.Shell.AppHost.Forms.frmEnterpriseWithShares = Nothing
+        Global.My.Forms.frmEnterpriseWithShares = Nothing
         If Not IsInputFromProgram Then
             If _reportSelection.ReportKey = "Report222" Or _reportSelection.ReportKey = "Report223" Or _reportSelection.ReportKey = "Report224" Or _reportSelection.ReportKey = "Report225" Then
                 ProcessSpecicUserShareInput()

@@ -122,7 +122,7 @@ Partial Public Class frmReplacePermissionsWizard
                     mobjProcessingDialog = New ProgressDialogController
                     mobjProcessingDialog.DialogCaption = "Importing..."
                     mobjProcessingDialog.DataCollectorObject = Me
-                    mobjProcessingDialog.ProgressDialog = frmProgressDialog
+                    mobjProcessingDialog.ProgressDialog = ProgressDialog
                     mobjProcessingDialog.ShowDialog()
                 End If
             Else

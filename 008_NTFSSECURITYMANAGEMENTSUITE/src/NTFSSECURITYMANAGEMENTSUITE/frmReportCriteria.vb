@@ -86,7 +86,7 @@ Public Class frmReportCriteria
         Me.ToDatePicker.Value = Today
         With Me.HostSharesTree
             .CheckBoxes = True
-            .ImageList = Shell.AppHost.Forms.MainForm.img16by16
+            .ImageList = My.Forms.MainForm.img16by16
             ' OwnerDrawAll is needed so DrawNode fires; without it host nodes would keep their
             ' checkboxes.
             .DrawMode = System.Windows.Forms.TreeViewDrawMode.OwnerDrawAll

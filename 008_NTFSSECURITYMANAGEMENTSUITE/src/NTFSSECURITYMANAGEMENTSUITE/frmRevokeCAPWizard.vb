@@ -191,7 +191,7 @@ Partial Public Class frmRevokeCAP
                 mobjProcessingDialog = New ProgressDialogController
                 mobjProcessingDialog.DialogCaption = "Importing..."
                 mobjProcessingDialog.DataCollectorObject = Me
-                mobjProcessingDialog.ProgressDialog = My.Forms.frmProgressDialog
+                mobjProcessingDialog.ProgressDialog = My.Forms.ProgressDialog
                 ' The import runs while this modal progress dialog is open. The Add button is
                 ' updated only after the dialog closes.
                 mobjProcessingDialog.ShowDialog()

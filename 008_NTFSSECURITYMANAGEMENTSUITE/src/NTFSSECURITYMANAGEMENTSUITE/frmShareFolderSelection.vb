@@ -304,9 +304,9 @@ Public Class frmShareFolderSelection
         'Show the host selection form
         Me.ReportInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.enumFolderwithUserGiven
         Me.ReportInfo.EnumObjectType = "Reports-Enumeration-Shares"
-        My.Forms.frmEnterprise.gobjReportInfo = OBJReportInfo
-        My.Forms.frmEnterprise.ShowDialog()
-        My.Forms.frmEnterprise = Nothing
+        My.Forms.EnterpriseSelectionForm.gobjReportInfo = OBJReportInfo
+        My.Forms.EnterpriseSelectionForm.ShowDialog()
+        My.Forms.EnterpriseSelectionForm = Nothing
         If Not blnHostsExists Then
             If Me.ReportInfo.IsSearchReport = True Then
                 ProcessSpecicUserShareInput(False)

@@ -96,7 +96,7 @@ Public Class frmVulnerabilitiesReports
         ReportHelpers.SetDataHandler(Me, "Vulnerabilities")
 
 
-        AppHost.Forms.MainForm.SetDataAvailable(False)
+        My.Forms.MainForm.SetDataAvailable(False)
 
     End Sub
 
@@ -111,7 +111,7 @@ Public Class frmVulnerabilitiesReports
         ReportHelpers.SetDataHandler(Me, "Vulnerabilities")
 
         Me.Text = "Security Vulnerabilities Reports - " & _sVSelectionInfoObject.reportName
-        ReportHelpers.SetToolBarButtonsImage(tbrTools, AppHost.Forms.MainForm.img16by16)
+        ReportHelpers.SetToolBarButtonsImage(tbrTools, My.Forms.MainForm.img16by16)
 
         ReportNameBox.Text = _sVSelectionInfoObject.reportName
         If _sVSelectionInfoObject.isVulnerabilitiesReport Then
@@ -124,7 +124,7 @@ Public Class frmVulnerabilitiesReports
         ReportHelpers.GI_ActiveWindows += 1
         Form_Resize(Me, New EventArgs())
 
-        If (AppHost.Forms.MainForm.tmrAction.Enabled) Then
+        If (My.Forms.MainForm.tmrAction.Enabled) Then
             ' Both branches size the window to five sixths of the parent's width and two thirds of
             ' its height. A 1200 x 900 parent gives 1000 x 600.
             Me.Width = (Me.Parent.DisplayRectangle.Width) - (Me.Parent.DisplayRectangle.Width / 6)
@@ -188,8 +188,8 @@ Public Class frmVulnerabilitiesReports
 
             ' A visible warning label means a cancelled state is set, and it is cleared before a
             ' new run.
-            If AppHost.Forms.MainForm.WarningLabel.Visible Then
-                AppHost.Forms.MainForm.SetCancelled(False)
+            If My.Forms.MainForm.WarningLabel.Visible Then
+                My.Forms.MainForm.SetCancelled(False)
             End If
         Else
             StatusPanel.Visible = False
@@ -299,7 +299,7 @@ Public Class frmVulnerabilitiesReports
                 txtCurrentlyProcessedFolderName.Visible = False
             End If
             If (Grd1.RowCount >= 1) Then
-                AppHost.Forms.MainForm.SetDataAvailable(False)
+                My.Forms.MainForm.SetDataAvailable(False)
             End If
 
             ' Success or Failed depends only on the row count, so an empty result shows Failed. An
@@ -367,7 +367,7 @@ Public Class frmVulnerabilitiesReports
 
             Grd1.Focus()
             ReportHelpers.SetMenuFor("Grid", 0, 0)
-            Grd1.ContextMenuStrip = AppHost.Forms.MainForm.GridContextMenu
+            Grd1.ContextMenuStrip = My.Forms.MainForm.GridContextMenu
             Grd1.ContextMenuStrip.Show(Grd1, New Point(e.X, e.Y))
             Grd1.ContextMenuStrip.Close()
 

@@ -204,7 +204,7 @@ Partial Public Class frmSVWizard
             mobjProcessingDialog = New NtfsSecurityReports.ProgressDialogController()
             mobjProcessingDialog.DialogCaption = "Importing..."
             mobjProcessingDialog.DataCollectorObject = Me
-            mobjProcessingDialog.ProgressDialog = frmProgressDialog
+            mobjProcessingDialog.ProgressDialog = ProgressDialog
             mobjProcessingDialog.ShowDialog()
         End If
         Exit Sub

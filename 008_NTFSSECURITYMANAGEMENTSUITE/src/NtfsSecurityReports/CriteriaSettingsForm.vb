@@ -192,11 +192,11 @@ Friend Class CriteriaSettingsForm
     End Sub
     Private Sub cmdAdd_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdAdd.Click
 
-        Global.Shell.AppHost.Forms.frmGroupInfo.gAcctNamesTree = tvwAccounts
-        Global.Shell.AppHost.Forms.frmGroupInfo.ShowDialog()
+        Global.My.Forms.frmGroupInfo.gAcctNamesTree = tvwAccounts
+        Global.My.Forms.frmGroupInfo.ShowDialog()
         ' The dialog instance is released once it closes, after it has worked on tvwAccounts
         ' directly.
-        Global.Shell.AppHost.Forms.frmGroupInfo = Nothing
+        Global.My.Forms.frmGroupInfo = Nothing
 
     End Sub
     Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click

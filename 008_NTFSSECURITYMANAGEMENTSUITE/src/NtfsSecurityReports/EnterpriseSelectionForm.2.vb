@@ -195,9 +195,9 @@ L1:
         Private Sub ApplyToClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdApplyTo.Click
             ' Both trees are handed to frmApplyTo before it is shown modally, so it works on this
             ' form's tvwApplyToReports.
-            Shell.AppHost.Forms.frmApplyTo.gApplyToReportsTree = tvwApplyToReports
-            Shell.AppHost.Forms.frmApplyTo.gSourceTree = gobjReportInfo.ReportsTreeview
-            Shell.AppHost.Forms.frmApplyTo.ShowDialog()
+            My.Forms.frmApplyTo.gApplyToReportsTree = tvwApplyToReports
+            My.Forms.frmApplyTo.gSourceTree = gobjReportInfo.ReportsTreeview
+            My.Forms.frmApplyTo.ShowDialog()
         End Sub
 
         Private Sub CancelClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click

@@ -18,7 +18,7 @@ Private Sub HandleDomainNodeSelect(ByVal sender As Object, ByVal e As System.Win
 	' A first child keyed "torch" marks a domain whose servers are not loaded yet. Loading happens
 	' once, on the first expand.
 	If lFromNode.FirstNode.ImageKey = "torch" Then
-		Shell.AppHost.Forms.MainForm.msg.Text = "Searching servers in '" & lFromNode.Text & "' domain..."
+		My.Forms.MainForm.msg.Text = "Searching servers in '" & lFromNode.Text & "' domain..."
 			If _isSelectionLocked Then
 				ReportHelpers.FillTreeWithComputersForEnterPrise(tvwEnterprise, lFromNode, False, "unchecked", "", True)
 			Else
@@ -26,7 +26,7 @@ Private Sub HandleDomainNodeSelect(ByVal sender As Object, ByVal e As System.Win
 			End If
 		' Lets the status text repaint before it is cleared.
 		System.Windows.Forms.Application.DoEvents()
-		Shell.AppHost.Forms.MainForm.msg.Text = ""
+		My.Forms.MainForm.msg.Text = ""
 		'If any child nodes then propapage the parent node check status
 		If lFromNode.Checked AndAlso (lFromNode.Checked = True Or lFromNode.Checked = False) Then
 			' Must be cleared, or ToggleNodeCheck would ignore the call below.
@@ -77,7 +77,7 @@ Private Sub ToggleNodeCheck(ByVal sender As Object, ByVal e As System.Windows.Fo
 
 	If Node.Text = "Click here to add servers" Then
 		Dim frm As New NTFSSECURITYMANAGEMENTSUITE.frmConfigureServers
-		Shell.AppHost.Forms.frmConfigureServers.ShowDialog()
+		My.Forms.frmConfigureServers.ShowDialog()
 		FillFileServerIntoTreeview(tvwEnterprise, True)
 	End If
 

@@ -4,7 +4,7 @@ Imports NTFSSecurityManagementSuiteCommon
 Imports NTFSSuiteDomainScanner
 
 Namespace NtfsSecurityReports
-Partial Friend Class EnterpriseShareForm
+Partial Friend Class frmEnterpriseWithShares
     Inherits System.Windows.Forms.Form
 
     Private Sub OnEnterpriseNodeMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles ReportTreeView.NodeMouseClick

@@ -1,10 +1,10 @@
 Namespace NtfsSecurityReports
-Partial Class EnterpriseShareForm
+Partial Class frmEnterpriseWithShares
 	Inherits System.Windows.Forms.Form
 #Region "Windows Form Designer generated code "
 	<System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
 		Me._components = New System.ComponentModel.Container()
-		Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(EnterpriseShareForm))
+		Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmEnterpriseWithShares))
 		Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me._components)
 		Me.cmdEditProfile = New System.Windows.Forms.Button()
 		Me.cmdNewProfile = New System.Windows.Forms.Button()

@@ -5,7 +5,7 @@ Imports NTFSSecurityManagementSuiteCommon.mVariables
 Imports NTFSSecurityManagementSuiteCommon.mGlob
 
 Namespace NtfsSecurityReports
-Partial Friend Class EnterpriseShareForm
+Partial Friend Class frmEnterpriseWithShares
     Inherits System.Windows.Forms.Form
 
     ''' <summary>

@@ -15,7 +15,7 @@ Imports NTFSSecurityManagementSuiteCommon.CustomizedReports
 
 
 Namespace NtfsSecurityReports
-Partial Friend Class EnterpriseShareForm
+Partial Friend Class frmEnterpriseWithShares
     Inherits System.Windows.Forms.Form
 
 #Region " Windows Form Designer generated code "

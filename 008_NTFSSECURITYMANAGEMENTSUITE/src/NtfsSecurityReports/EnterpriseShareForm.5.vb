@@ -2,7 +2,7 @@ Imports Pelvera.DirectoryServices
 Imports Pelvera.Windows.Management
 Imports Pelvera.Windows.Application
 Namespace NtfsSecurityReports
-Partial Friend Class EnterpriseShareForm
+Partial Friend Class frmEnterpriseWithShares
     Inherits System.Windows.Forms.Form
 
     Private Sub HandleNodeMouseClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles tvwEnterprise.NodeMouseClick

@@ -4,7 +4,7 @@ Imports VB = Microsoft.VisualBasic
 
 
 Namespace NtfsSecurityReports
-Partial Friend Class EnterpriseShareForm
+Partial Friend Class frmEnterpriseWithShares
     Inherits System.Windows.Forms.Form
 
     Private Sub ApplyHostCheckStates(ByRef treeObject As Object, ByVal scheduleName As String, ByVal useScanOption As Boolean)

@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports NTFSSecurityManagementSuiteCommon
 Namespace NtfsSecurityReports
-Partial Friend Class EnterpriseShareForm
+Partial Friend Class frmEnterpriseWithShares
     Inherits System.Windows.Forms.Form
 
 

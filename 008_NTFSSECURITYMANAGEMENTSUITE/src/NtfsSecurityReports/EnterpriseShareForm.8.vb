@@ -2,7 +2,7 @@ Imports NTFSSecurityManagementSuiteCommon
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
 Namespace NtfsSecurityReports
-Partial Friend Class EnterpriseShareForm
+Partial Friend Class frmEnterpriseWithShares
     Inherits System.Windows.Forms.Form
 
     Private Sub LoadTaskHosts(ByRef objSender As Object, ByRef strTaskName As String)

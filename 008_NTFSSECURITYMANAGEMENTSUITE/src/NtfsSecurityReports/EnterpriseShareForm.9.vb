@@ -1,7 +1,7 @@
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
 Namespace NtfsSecurityReports
-Partial Friend Class EnterpriseShareForm
+Partial Friend Class frmEnterpriseWithShares
     Inherits System.Windows.Forms.Form
 
     Private Sub AddShareNode(ByVal strDomainName As String, ByVal strServerName As String, ByVal strShareName As String, ByRef tndDomain As TreeNode, ByVal blnEnumerateUsers As Boolean, ByVal blnEnumerateShareUsers As Boolean)

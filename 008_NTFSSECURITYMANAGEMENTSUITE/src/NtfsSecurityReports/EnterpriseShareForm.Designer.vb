@@ -1,6 +1,6 @@
 Namespace NtfsSecurityReports
 <Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Partial Friend Class EnterpriseShareForm
+Partial Friend Class frmEnterpriseWithShares
     Inherits System.Windows.Forms.Form
 
     'Required by the Windows Form Designer

@@ -2,7 +2,7 @@ Imports NTFSSecurityManagementSuiteCommon
 Imports Microsoft.VisualBasic.Compatibility
 
 Namespace NtfsSecurityReports
-Partial Friend Class EnterpriseShareForm
+Partial Friend Class frmEnterpriseWithShares
     Inherits System.Windows.Forms.Form
 
 #Region "Enterprise Tab Controls"

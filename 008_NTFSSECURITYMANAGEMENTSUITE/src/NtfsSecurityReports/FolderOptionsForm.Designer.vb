@@ -1,6 +1,6 @@
 Namespace NtfsSecurityReports
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Partial Class FolderOptionsForm
+Partial Class frmFolderOptions
     Inherits System.Windows.Forms.Form
 
     'Form overrides dispose to clean up the component list.

@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 Namespace NtfsSecurityReports
-Partial Friend Class FolderOptionsForm 
+Partial Friend Class frmFolderOptions 
     Inherits System.Windows.Forms.Form
 
     ''' <summary>

@@ -10,7 +10,7 @@ Imports System.ComponentModel.Design
 
 
 Namespace NtfsSecurityReports
-Partial Friend Class MdiMainForm
+Partial Friend Class MainForm
     Inherits Form
 
     ''' <summary>

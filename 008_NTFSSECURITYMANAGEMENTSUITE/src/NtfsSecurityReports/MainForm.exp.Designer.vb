@@ -3162,7 +3162,7 @@ Partial Class ReportWizardForm
         Me.TextBox1.TabIndex = 139
         Me.TextBox1.TabStop = False
         '
-        'frmPowerExport
+        'ReportWizardForm
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font

@@ -2,7 +2,7 @@ Imports System.IO
 Imports NTFSSecurityManagementSuiteCommon
 
 Namespace NtfsSecurityReports
-Partial Friend Class MdiMainForm
+Partial Friend Class MainForm
 
     Inherits System.Windows.Forms.Form
 
@@ -48,7 +48,7 @@ ErrHandler:
         ' session.
         Kill(CurrentPath(TempFolder, False) & "\*.ark")
         AppConstants.gobjConnectionMGR = Nothing
-        Shell.AppHost.Forms.frmSplash.Close()
+        My.Forms.frmSplash.Close()
     End Sub
 
     Public Sub AboutNTFSSecurityManagementSuite()
@@ -115,12 +115,12 @@ ErrHandler:
         End Try
     End Sub
     Public Sub MnuHelpReadMe_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs)
-        Shell.AppHost.Forms.frmReadMe.ShowDialog()
-        Shell.AppHost.Forms.frmReadMe = Nothing
+        My.Forms.frmReadMe.ShowDialog()
+        My.Forms.frmReadMe = Nothing
     End Sub
     Public Sub MnuHelpTips_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs)
-        Shell.AppHost.Forms.frmTips.ShowDialog()
-        Shell.AppHost.Forms.frmTips = Nothing
+        My.Forms.frmTips.ShowDialog()
+        My.Forms.frmTips = Nothing
     End Sub
 
     Public Sub MnuNewDomains_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs)
@@ -140,9 +140,9 @@ ErrHandler:
 
     Public Sub MnuNewReports_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs)
         ' Set as an MDI child of this window before Show so it opens inside it.
-        Shell.AppHost.Forms.frmViewBuiltinReports.MdiParent = CType(Me, Form)
+        My.Forms.frmViewBuiltinReports.MdiParent = CType(Me, Form)
         Me.Refresh()
-        Shell.AppHost.Forms.frmViewBuiltinReports.Show()
+        My.Forms.frmViewBuiltinReports.Show()
     End Sub
     Public Sub MnuNewResources_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs)
 
@@ -195,12 +195,12 @@ ErrHandler:
                 ' dialog. Both references are dropped once the dialog closes.
                 ReportHelpers.MoveDataForTaskEx("Temp", objTempSet)
                 CurrForm = New ReportWizardForm
-                Shell.AppHost.Forms.frmPowerExport.gTaskSettings = objTempSet
-                Shell.AppHost.Forms.frmPowerExport.ShowDialog()
+                My.Forms.ReportWizardForm.gTaskSettings = objTempSet
+                My.Forms.ReportWizardForm.ShowDialog()
                 objTempSet = Nothing
-                Shell.AppHost.Forms.frmPowerExport = Nothing
+                My.Forms.ReportWizardForm = Nothing
             Case "scheduledtasks"
-                Shell.AppHost.Forms.frmSchedule.ShowDialog()
+                My.Forms.frmScheduleTask.ShowDialog()
 
             Case "arkhivestandardreports"
                 objTempSet = New TaskSettings

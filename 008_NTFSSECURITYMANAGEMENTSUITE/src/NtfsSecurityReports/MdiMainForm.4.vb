@@ -3,7 +3,7 @@ Imports NTFSSecurityManagementSuiteCommon.ADConnectionManager
 Imports NTFSSuiteDomainScanner
 
 Namespace NtfsSecurityReports
-Partial Friend Class MdiMainForm
+Partial Friend Class MainForm
 	Inherits System.Windows.Forms.Form
 	
 	

@@ -8,7 +8,7 @@ Imports Microsoft.Win32
 Imports NTFSSecurityManagementSuite
 
 Namespace NtfsSecurityReports
-Partial Friend Class MdiMainForm
+Partial Friend Class MainForm
     Inherits Form
 
     ''' <summary>

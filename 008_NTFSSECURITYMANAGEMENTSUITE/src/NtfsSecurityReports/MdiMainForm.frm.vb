@@ -3,7 +3,7 @@ Imports NTFSSecurityManagementSuiteCommon.mVariables
 Imports NTFSSecurityManagementSuiteCommon.mGlob
 
 Namespace NtfsSecurityReports
-Partial Class MdiMainForm
+Partial Class MainForm
 	Inherits System.Windows.Forms.Form
 	Public WithEvents tmrAction As System.Windows.Forms.Timer
 	Public WithEvents MnuPopupRefresh As System.Windows.Forms.ToolStripMenuItem
@@ -28,8 +28,8 @@ Partial Class MdiMainForm
         Dim D_Ahandler As Object = New NTFSAuditorManager.DataHandler
         D_Ahandler.Copy(GObj_DataHandler)
 
-        frmSchedule.ShowDialog()
-        frmSchedule = Nothing
+        frmScheduleTask.ShowDialog()
+        frmScheduleTask = Nothing
 
         GObj_DataHandler.Copy(D_Ahandler)
         D_Ahandler = Nothing
@@ -311,7 +311,7 @@ Partial Class MdiMainForm
         EvaluateModuleLicenses(ButtonPressed, blnShowAbtBox, blnSetFocus)
 
         If blnShowAbtBox = True Then
-            frmAbout.DialogButtonStyle = ButtonPressed
+            AboutForm.DialogButtonStyle = ButtonPressed
             ShowAboutDialog(Me, My.Resources.ntfs_audit_021, True)
 
             If blnIsPathChanged = True Then
@@ -372,7 +372,7 @@ Partial Class MdiMainForm
     End Sub
 
     Public Sub MnuPopupPowerExport_Click(eventSender As Object, eventArgs As EventArgs)
-        frmSchedule.ShowDialog()
+        frmScheduleTask.ShowDialog()
     End Sub
 
     Public Sub MnuPopupPreview_Click(eventSender As Object, eventArgs As EventArgs)

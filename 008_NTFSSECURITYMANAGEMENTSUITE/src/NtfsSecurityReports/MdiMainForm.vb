@@ -1,6 +1,6 @@
 Namespace NtfsSecurityReports
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Partial Friend Class MdiMainForm
+Partial Friend Class MainForm
     Inherits System.Windows.Forms.Form
 
     'Required by the Windows Form Designer

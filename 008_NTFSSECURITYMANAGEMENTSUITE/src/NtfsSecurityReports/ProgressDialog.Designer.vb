@@ -118,7 +118,7 @@ Partial Class ProgressDialog
         Me.CurrentProcessingDescription.Size = New System.Drawing.Size(270, 58)
         Me.CurrentProcessingDescription.TabIndex = 10
         '
-        'frmProgressDialog
+        'ProgressDialog
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 14.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font

@@ -46,7 +46,7 @@ Partial Module ReportHelpers
             If IsPresentAlready = False Then
                 If subitems.Count <> 0 Then
                     CheckCreateTempFileForReference()
-                    refds.ReadXml(IO.Path.Combine(Shell.AppHost.Application.Info.DirectoryPath, "ReferenceSelecteddetails.xml"))
+                    refds.ReadXml(IO.Path.Combine(My.Application.Info.DirectoryPath, "ReferenceSelecteddetails.xml"))
                     Dim dr As DataRow
                     If reftbl.Columns.Contains("mainitem") = False Then reftbl.Columns.Add("mainitem")
                     If reftbl.Columns.Contains("itemcount") = False Then reftbl.Columns.Add("itemcount")
@@ -76,12 +76,12 @@ Partial Module ReportHelpers
                         ' different widths share one table.
                         refds.Merge(reftbl)
                     End If
-                    refds.WriteXml(IO.Path.Combine(Shell.AppHost.Application.Info.DirectoryPath, "ReferenceSelecteddetails.xml"))
+                    refds.WriteXml(IO.Path.Combine(My.Application.Info.DirectoryPath, "ReferenceSelecteddetails.xml"))
                     Exit Sub
                 End If
             Else
                 Dim filter As String = String.Empty
-                refds.ReadXml(IO.Path.Combine(Shell.AppHost.Application.Info.DirectoryPath, "ReferenceSelecteddetails.xml"))
+                refds.ReadXml(IO.Path.Combine(My.Application.Info.DirectoryPath, "ReferenceSelecteddetails.xml"))
                 ' Single quotes are doubled for the Select filter syntax, so a'b becomes
                 ' [mainitem] ='a''b'.
                 filter = "[mainitem] ='" + Replace(mainitem, "'", "''") + "'"
@@ -117,7 +117,7 @@ Partial Module ReportHelpers
                     Else
                         refds.Merge(reftbl)
                     End If
-                    refds.WriteXml(IO.Path.Combine(Shell.AppHost.Application.Info.DirectoryPath, "ReferenceSelecteddetails.xml"))
+                    refds.WriteXml(IO.Path.Combine(My.Application.Info.DirectoryPath, "ReferenceSelecteddetails.xml"))
                 End If
 
             End If
@@ -133,8 +133,8 @@ Partial Module ReportHelpers
     Public Sub CheckCreateTempFileForCompared()
         Dim refds As New DataSet("ComparedSelection")
         Try
-            If Not System.IO.File.Exists(IO.Path.Combine(Shell.AppHost.Application.Info.DirectoryPath, "ComparedSelecteddetails.xml")) Then
-                refds.WriteXml(IO.Path.Combine(Shell.AppHost.Application.Info.DirectoryPath, "ComparedSelecteddetails.xml"))
+            If Not System.IO.File.Exists(IO.Path.Combine(My.Application.Info.DirectoryPath, "ComparedSelecteddetails.xml")) Then
+                refds.WriteXml(IO.Path.Combine(My.Application.Info.DirectoryPath, "ComparedSelecteddetails.xml"))
             End If
         Catch ex As Exception
 
@@ -154,7 +154,7 @@ Partial Module ReportHelpers
             If IsPresentAlready = False Then
                 If subitems.Count <> 0 Then
                     CheckCreateTempFileForReference()
-                    refds.ReadXml(IO.Path.Combine(Shell.AppHost.Application.Info.DirectoryPath, "ComparedSelecteddetails.xml"))
+                    refds.ReadXml(IO.Path.Combine(My.Application.Info.DirectoryPath, "ComparedSelecteddetails.xml"))
                     Dim dr As DataRow
                     If reftbl.Columns.Contains("mainitem") = False Then reftbl.Columns.Add("mainitem")
                     If reftbl.Columns.Contains("itemcount") = False Then reftbl.Columns.Add("itemcount")
@@ -177,12 +177,12 @@ Partial Module ReportHelpers
                     Else
                         refds.Merge(reftbl)
                     End If
-                    refds.WriteXml(IO.Path.Combine(Shell.AppHost.Application.Info.DirectoryPath, "ComparedSelecteddetails.xml"))
+                    refds.WriteXml(IO.Path.Combine(My.Application.Info.DirectoryPath, "ComparedSelecteddetails.xml"))
                     Exit Sub
                 End If
             Else
                 Dim filter As String = String.Empty
-                refds.ReadXml(IO.Path.Combine(Shell.AppHost.Application.Info.DirectoryPath, "ComparedSelecteddetails.xml"))
+                refds.ReadXml(IO.Path.Combine(My.Application.Info.DirectoryPath, "ComparedSelecteddetails.xml"))
                 ' Quotes are doubled as in the reference selection filter.
                 filter = "[mainitem] ='" + Replace(mainitem, "'", "''") + "'"
                 Dim selectrows() As DataRow = refds.Tables("Selecteddetails").Select(filter)
@@ -215,7 +215,7 @@ Partial Module ReportHelpers
                     Else
                         refds.Merge(reftbl)
                     End If
-                    refds.WriteXml(IO.Path.Combine(Shell.AppHost.Application.Info.DirectoryPath, "ComparedSelecteddetails.xml"))
+                    refds.WriteXml(IO.Path.Combine(My.Application.Info.DirectoryPath, "ComparedSelecteddetails.xml"))
                 End If
 
             End If
@@ -234,7 +234,7 @@ Partial Module ReportHelpers
         Dim filter As String = String.Empty
         Dim bln As Boolean = False
         Try
-            refds.ReadXml(IO.Path.Combine(Shell.AppHost.Application.Info.DirectoryPath, "ComparedSelecteddetails.xml"))
+            refds.ReadXml(IO.Path.Combine(My.Application.Info.DirectoryPath, "ComparedSelecteddetails.xml"))
             filter = "[mainitem]='" & Replace(mainitem, "'", "''") & "'"
             ' When the file holds no tables, the result stays False rather than looking up a table
             ' that is not there.
@@ -267,7 +267,7 @@ Partial Module ReportHelpers
         Dim refds As New DataSet("ComparedSelection")
         Dim filter As String = String.Empty
         Try
-            refds.ReadXml(IO.Path.Combine(Shell.AppHost.Application.Info.DirectoryPath, "ComparedSelecteddetails.xml"))
+            refds.ReadXml(IO.Path.Combine(My.Application.Info.DirectoryPath, "ComparedSelecteddetails.xml"))
             filter = "[mainitem]='" & Replace(mainitem, "'", "''") & "'"
             Dim selectrows() As DataRow = refds.Tables("Selecteddetails").Select(filter)
             Dim itm As DataRow

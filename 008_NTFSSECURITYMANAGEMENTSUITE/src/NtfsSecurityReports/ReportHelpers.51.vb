@@ -64,7 +64,7 @@ Partial Module ReportHelpers
                 Result = MessageBox.Show("The report has been collected on " & strReportDate & ". Do you want to refresh the report?", GStr_MsgCap, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                 ' Only a Yes answer sets the flags. A No answer never resets them to False.
                 If Result = Windows.Forms.DialogResult.Yes Then
-                    Dim intCount As Integer = frmFilter.lbConditions.Items.Count
+                    Dim intCount As Integer = FilterForm.lbConditions.Items.Count
                     ShowDialog = True
                     blnForced = True
                 End If

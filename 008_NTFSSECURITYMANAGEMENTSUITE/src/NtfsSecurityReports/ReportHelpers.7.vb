@@ -28,7 +28,7 @@ Partial Module ReportHelpers
         Dim gid As NTFSAuditorManager.DataHandler = GObj_DataHandler
         ' Without a report form or an active MDI child there is no tree or grid to work with.
         If gid.GFrm Is Nothing Then Exit Sub
-        If Shell.AppHost.Forms.MainForm.ActiveMdiChild Is Nothing Then Exit Sub
+        If My.Forms.MainForm.ActiveMdiChild Is Nothing Then Exit Sub
         Dim gfrg As Integer
         ' The old columns are removed first so that a stale report is not shown while data loads.
         gid.GFrm.Grd1.ColumnCount = 0
@@ -37,13 +37,13 @@ Partial Module ReportHelpers
         ' The stored-data check runs only when no dialog was requested and the tab is one of these
         ' five. For a tree node with an error icon it is skipped and ShowDialog stays False.
         If ShowDialog = False And (gid.GStr_Tab = "Resources-Folders" Or gid.GStr_Tab = "Resources-Files" Or gid.GStr_Tab = "Domains-Summary" Or gid.GStr_Tab = "Domains-Shares" Or gid.GStr_Tab = "Domains-Applications") Then
-            If Not (Shell.AppHost.Forms.MainForm.ActiveMdiChild.tvwEnterprise.SelectedNode.ImageKey = "domainerror" Or Shell.AppHost.Forms.MainForm.ActiveMdiChild.tvwEnterprise.SelectedNode.ImageKey = "computererror") Then
+            If Not (My.Forms.MainForm.ActiveMdiChild.tvwEnterprise.SelectedNode.ImageKey = "domainerror" Or My.Forms.MainForm.ActiveMdiChild.tvwEnterprise.SelectedNode.ImageKey = "computererror") Then
                 If gid.GStr_Tab = "Resources-Folders" Then
                     Dim SQLStr1 As String = String.Empty
                     Dim SQLStr2 As String = String.Empty
                     'Set GObj_DataHandler....
 
-                    SetDomain_Host(Shell.AppHost.Forms.MainForm.ActiveMdiChild.tvwEnterprise, gid.GStr_Resource)
+                    SetDomain_Host(My.Forms.MainForm.ActiveMdiChild.tvwEnterprise, gid.GStr_Resource)
                     If ADConnectionManager.BackEndDatabase = 0 Then
                         ' For resource reports Src is the host with a leading \\, e.g. host SRV1
                         ' gives Src='\\SRV1'. Domain reports match on the bare domain name.
@@ -69,7 +69,7 @@ Partial Module ReportHelpers
                     Dim SQLStr2 As String = String.Empty
                     'Set GObj_DataHandler....
 
-                    SetDomain_Host(Shell.AppHost.Forms.MainForm.ActiveMdiChild.tvwEnterprise, gid.GStr_Resource)
+                    SetDomain_Host(My.Forms.MainForm.ActiveMdiChild.tvwEnterprise, gid.GStr_Resource)
                     If ADConnectionManager.BackEndDatabase = 0 Then
                         SQLStr1 = "Select ReportStatus from tblStatus Where Src=" & Quotes("\\" & gid.GStr_Host) & " And ReportName = " & Quotes("Files")
                         SQLStr2 = "Select ReportStatus,ReportDate from tblStatus Where Src=" & Quotes("\\" & gid.GStr_Host) & " And ReportName = " & Quotes("Files")
@@ -92,7 +92,7 @@ Partial Module ReportHelpers
                     Dim SQLStr2 As String
                     'Set GObj_DataHandler....
 
-                    SetDomain_Host(Shell.AppHost.Forms.MainForm.ActiveMdiChild.tvwEnterprise, gid.GStr_Resource)
+                    SetDomain_Host(My.Forms.MainForm.ActiveMdiChild.tvwEnterprise, gid.GStr_Resource)
                     ' The report name is the text after the dash, e.g. Domains-Shares gives
                     ' Shares.
                     TmpStrMe = Mid$(gid.GStr_Tab, InStr(gid.GStr_Tab, "-") + 1)
@@ -120,7 +120,7 @@ Partial Module ReportHelpers
                     Dim DBN As String
                     'Set GObj_DataHandler....
 
-                    SetDomain_Host(Shell.AppHost.Forms.MainForm.ActiveMdiChild.tvwEnterprise, gid.GStr_Resource)
+                    SetDomain_Host(My.Forms.MainForm.ActiveMdiChild.tvwEnterprise, gid.GStr_Resource)
                     TmpStrMe = Mid$(gid.GStr_Tab, InStr(gid.GStr_Tab, "-") + 1)
                     SQLStr1 = "Select ReportStatus from [tblStatus] Where Src=" & Quotes(gid.GStr_Domain) & " And ReportName = " & Quotes(TmpStrMe)
                     DBN = IIf(ADConnectionManager.BackEndDatabase = 0, gid.DbName(gid.GStr_Resource), gid.SingleSQLDbName(gid.GStr_Resource))
@@ -141,7 +141,7 @@ Partial Module ReportHelpers
                 ' Screen updates of the report form are frozen while the modal dialog is open, and
                 ' released with 0 as soon as it closes.
                 LockWindowUpdate(gid.GFrm.Handle.ToInt32)
-                countOf.ShowDialog(Shell.AppHost.Forms.MainForm)
+                countOf.ShowDialog(My.Forms.MainForm)
                 countOf = Nothing
                 LockWindowUpdate(0)
                 gid.GFrm.Refresh()
@@ -153,11 +153,11 @@ Partial Module ReportHelpers
             End If
         ElseIf gid.GStr_Resource = "Domains" And ShowDialog = True Then
             If gid.GStr_Tab = "Domains-Summary" Or gid.GStr_Tab = "Domains-Shares" Or gid.GStr_Tab = "Domains-Applications" Then
-                LockWindowUpdate(Shell.AppHost.Forms.MainForm.ActiveMdiChild.Handle.ToInt32)
-                Shell.AppHost.Forms.frmSelectHosts.ShowDialog()
-                Shell.AppHost.Forms.frmSelectHosts = Nothing
+                LockWindowUpdate(My.Forms.MainForm.ActiveMdiChild.Handle.ToInt32)
+                My.Forms.frmSelectHosts.ShowDialog()
+                My.Forms.frmSelectHosts = Nothing
                 LockWindowUpdate(0)
-                Shell.AppHost.Forms.frmSelectHosts = Nothing
+                My.Forms.frmSelectHosts = Nothing
                 ' The scan option and profile are read only after the host selection dialog
                 ' closes, and are passed to Collect below.
                 ServersApplyFilter = gid.GFrm.ScanOption
@@ -169,7 +169,7 @@ Partial Module ReportHelpers
         ElseIf gid.GStr_Resource = "EnvironmentInfos" And ShowDialog = True Then
         End If
         ' Labels the node Server when it shows the greencomputer icon, otherwise Domain.
-        Shell.AppHost.Forms.MainForm.msg.Text = "Collecting data for '" & Shell.AppHost.Forms.MainForm.ActiveMdiChild.tvwEnterprise.SelectedNode.Text & "'" & IIf(Shell.AppHost.Forms.MainForm.ActiveMdiChild.tvwEnterprise.SelectedNode.ImageKey = "greencomputer", " Server", " Domain") & "...     "
+        My.Forms.MainForm.msg.Text = "Collecting data for '" & My.Forms.MainForm.ActiveMdiChild.tvwEnterprise.SelectedNode.Text & "'" & IIf(My.Forms.MainForm.ActiveMdiChild.tvwEnterprise.SelectedNode.ImageKey = "greencomputer", " Server", " Domain") & "...     "
         LockWindowUpdate(gid.GFrm.Handle.ToInt32)
         Cursor.Current = Cursors.WaitCursor
         Dim val_fin As Boolean = False
@@ -187,7 +187,7 @@ Partial Module ReportHelpers
             gid.GFrm.Tag = Replace(gid.GFrm.Tag, "V", "", 1, , vbBinaryCompare)
             gid.GFrm.Tag = Replace(gid.GFrm.Tag, "F", "", 1, , vbBinaryCompare)
             ARKObject = CreateObjectForARKManager(TName)
-            SetDomain_Host(Shell.AppHost.Forms.MainForm.ActiveMdiChild.tvwEnterprise, gid.GStr_Resource)
+            SetDomain_Host(My.Forms.MainForm.ActiveMdiChild.tvwEnterprise, gid.GStr_Resource)
             If ADConnectionManager.BackEndDatabase = 1 Then
                 ' The timestamp must be set on the handler before the handler is handed to the
                 ' collector on the next lines.

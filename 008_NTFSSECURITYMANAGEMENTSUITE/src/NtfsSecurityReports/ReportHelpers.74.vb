@@ -253,11 +253,11 @@ Partial Module ReportHelpers
     ''' on the main form. It should run once per closed report viewer.
     ''' </summary>
     Public Sub FormUnLoadforViewReport()
-        MdiMainForm.SetCancelled(False)
-        MdiMainForm.SetFiltered(False)
-        MdiMainForm.SetCustomized(False)
+        MainForm.SetCancelled(False)
+        MainForm.SetFiltered(False)
+        MainForm.SetCustomized(False)
         GI_ActiveWindows = GI_ActiveWindows - 1
-        MdiMainForm.SetDataAvailableforReportViewer(False)
+        MainForm.SetDataAvailableforReportViewer(False)
     End Sub
 
     Public Function EmailReportViewerDataEXForPermissionChangeData(ByVal ObjFrm As Object, ByVal strQuery As String, ByVal strDBFullPath As String, _

@@ -1,6 +1,6 @@
 Namespace NtfsSecurityReports
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Partial Class ReportHostsForm
+Partial Class frmReportHosts
 #Region "Windows Form Designer generated code "
     <System.Diagnostics.DebuggerNonUserCode()> Public Sub New()
         MyBase.New()
@@ -203,7 +203,7 @@ Partial Class ReportHostsForm
         Me.chkIncludeSid.Text = "Include SID"
         Me.chkIncludeSid.UseVisualStyleBackColor = False
         '
-        'ReportHostsForm
+        'frmReportHosts
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 14.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font

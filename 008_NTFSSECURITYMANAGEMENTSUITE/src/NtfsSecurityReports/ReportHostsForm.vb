@@ -10,7 +10,7 @@ Namespace NtfsSecurityReports
 ''' chosen by gCurrentAction. The caller must set the public fields before the form loads, because
 ''' Load and Activated read them.
 ''' </summary>
-Friend Class ReportHostsForm
+Friend Class frmReportHosts
 	Inherits System.Windows.Forms.Form
     Const C_MODULE As String = "NTFSSecurityManagementSuite-Main-frmReportHosts"
 

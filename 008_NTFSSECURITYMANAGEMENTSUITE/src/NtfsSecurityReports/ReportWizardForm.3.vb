@@ -85,7 +85,7 @@ Partial Friend Class ReportWizardForm
             ' This is True whenever CurrentStepIndex is zero or more.
             gTaskSettings.HasCustomData = (CurrentStepIndex >= 0)
             _taskDetails.m_strTaskParameters = Trim(TxtTaskName.Text)
-            Global.Shell.AppHost.Forms.MainForm.msg.Text = "Saving task details..."
+            Global.My.Forms.MainForm.msg.Text = "Saving task details..."
 
             ' TaskError is the inverse of the save result. The confirmation message is shown only
             ' when the save succeeded.
@@ -113,7 +113,7 @@ Partial Friend Class ReportWizardForm
             gTaskSettings.HasReportRequiringSharesListSelection = False
             gTaskSettings.HasReportRequiringUsersListSelection = False
             ReportHelpers.MoveDataForTaskEx("Source", gTaskSettings)
-            Global.Shell.AppHost.Forms.MainForm.msg.Text = ""
+            Global.My.Forms.MainForm.msg.Text = ""
 
             If bFlg = True Then
                 strDBConnString = String.Empty

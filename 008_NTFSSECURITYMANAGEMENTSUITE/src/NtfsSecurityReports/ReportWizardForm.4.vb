@@ -140,7 +140,7 @@ Partial Friend Class ReportWizardForm
             ' HasCustomData is true whenever CurrentStepIndex is 0 or more.
             gTaskSettings.HasCustomData = (Me.CurrentStepIndex >= 0)
             _taskDetails.m_strTaskParameters = Trim(Me.TxtTaskName.Text)
-            Shell.AppHost.Forms.MainForm.msg.Text = "Saving task details..."
+            My.Forms.MainForm.msg.Text = "Saving task details..."
             Dim blnResult As Boolean
             blnResult = SaveTaskSettings(gTaskSettings.Mode)
             gTaskSettings.TaskError = Not blnResult
@@ -175,7 +175,7 @@ Partial Friend Class ReportWizardForm
                 End If
             End If
             Call ReportHelpers.MoveDataForTaskEx("Source", gTaskSettings)
-            Shell.AppHost.Forms.MainForm.msg.Text = ""
+            My.Forms.MainForm.msg.Text = ""
             If blnResult Then
                 Dim strrepdbtype As String = String.Empty
                 Dim blnSQLDBCreationType As Boolean = False

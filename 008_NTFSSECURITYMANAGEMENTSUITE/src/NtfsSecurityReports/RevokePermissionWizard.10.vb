@@ -258,8 +258,8 @@ Partial Friend Class RevokePermissionWizard
     End Function
 
     Private Sub ShowPasswordDialog(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdSetpassword.Click
-        Shell.AppHost.Forms.frmPassword.m_TaskPWD = _credentials
-        With Shell.AppHost.Forms.frmPassword
+        My.Forms.frmPassword.m_TaskPWD = _credentials
+        With My.Forms.frmPassword
             ' The position is worked out in twips and converted back to pixels. At 96 DPI, 15
             ' twips is 1 pixel and 30 twips is 2 pixels, so the dialog sits just past
             ' lblScheduledTask.
@@ -267,7 +267,7 @@ Partial Friend Class RevokePermissionWizard
             .Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(Me.Left) + VB6.PixelsToTwipsX(SummaryPanel.Left) + VB6.PixelsToTwipsX(lblScheduledTask.Left) + 30)
             .ShowDialog()
         End With
-        Shell.AppHost.Forms.frmPassword = Nothing
+        My.Forms.frmPassword = Nothing
         Me.Refresh()
     End Sub
 End Class

@@ -6,7 +6,7 @@ Imports System.Text.RegularExpressions
 Imports System.IO
 
 Namespace NtfsSecurityReports
-Friend Class ScheduledTasksForm
+Friend Class frmScheduleTask
 
     Private Const item_HEIGHT As Short = 250
     Private Const TAB_CAPTION As Short = 6

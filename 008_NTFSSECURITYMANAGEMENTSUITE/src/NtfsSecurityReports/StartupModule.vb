@@ -35,9 +35,9 @@ Partial Friend Module StartupModule
     ''' Returns True unless the evaluation type is still None after the About dialog closes.
     ''' </summary>
     Public Function AskForRegister() As Boolean
-        frmAbout.ShowDialog()
-        ' Resetting the default instance means the next use of frmAbout creates a new form.
-        frmAbout = Nothing
+        AboutForm.ShowDialog()
+        ' Resetting the default instance means the next use of AboutForm creates a new form.
+        AboutForm = Nothing
         AskForRegister = IIf(mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.None, False, True)
     End Function
 
