@@ -266,16 +266,16 @@ Partial Public Class FrmCopyPermissionsWizard
 
         On Error GoTo Errorhandler
         ' Clearing FileName stops the previous choice from being preselected in the shared dialog.
-        My.Forms.MainForm.OpenDlgLoadSearch.FileName = ""
-        My.Forms.MainForm.OpenDlgLoadSearch.Filter = "Text And CSV Documents (*.txt,*.csv)| *.txt;*.csv"
+        My.Forms.MainForm.dlgOpenFile.FileName = ""
+        My.Forms.MainForm.dlgOpenFile.Filter = "Text And CSV Documents (*.txt,*.csv)| *.txt;*.csv"
 
-        Select Case My.Forms.MainForm.OpenDlgLoadSearch.ShowDialog()
+        Select Case My.Forms.MainForm.dlgOpenFile.ShowDialog()
 
             Case System.Windows.Forms.DialogResult.OK
 
                 ' The path is kept in a field because Prepare reads it from there rather than
                 ' taking a parameter.
-                _importFilePath = My.Forms.MainForm.OpenDlgLoadSearch.FileName
+                _importFilePath = My.Forms.MainForm.dlgOpenFile.FileName
 
                 If Not ReportHelpers.ISEmpty(_importFilePath) Then
 
@@ -511,16 +511,16 @@ Errorhandler:
 
         On Error GoTo Errorhandler
 
-        My.Forms.MainForm.OpenDlgLoadSearch.FileName = ""
-        My.Forms.MainForm.OpenDlgLoadSearch.Filter = "Text Documents (*.txt)|*.txt"
+        My.Forms.MainForm.dlgOpenFile.FileName = ""
+        My.Forms.MainForm.dlgOpenFile.Filter = "Text Documents (*.txt)|*.txt"
 
-        Select Case My.Forms.MainForm.OpenDlgLoadSearch.ShowDialog()
+        Select Case My.Forms.MainForm.dlgOpenFile.ShowDialog()
 
             Case System.Windows.Forms.DialogResult.OK
 
                 ' Unlike the source import, this path exits right after the dialog without
                 ' refreshing the wizard buttons.
-                _importFilePath = My.Forms.MainForm.OpenDlgLoadSearch.FileName
+                _importFilePath = My.Forms.MainForm.dlgOpenFile.FileName
 
                 If Not ReportHelpers.ISEmpty(_importFilePath) Then
                     mobjProcessingDialog = New ProgressDialogController

@@ -127,11 +127,11 @@ Archifound:
     Private Sub OnImportClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         On Error GoTo errHand
 
-        My.Forms.MainForm.openFileDialog1.FileName = ""
-        My.Forms.MainForm.openFileDialog1.Filter = "Text And CSV Documents (*.txt,*.csv)| *.txt;*.csv"
+        My.Forms.MainForm.dlgOpenFile.FileName = ""
+        My.Forms.MainForm.dlgOpenFile.Filter = "Text And CSV Documents (*.txt,*.csv)| *.txt;*.csv"
 
-        If My.Forms.MainForm.openFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            _importFilePath = My.Forms.MainForm.openFileDialog1.FileName
+        If My.Forms.MainForm.dlgOpenFile.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            _importFilePath = My.Forms.MainForm.dlgOpenFile.FileName
 
             If ReportHelpers.ISEmpty(_importFilePath) = False Then
                 ' A new controller is created for each import; Prepare uses it to report progress

@@ -96,12 +96,12 @@ Partial Public Class frmBRWizardForPermission
     Private Sub ImportFromFile(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdImportFolderUNCPathFromFile.Click
         On Error GoTo ErrHandler
 
-        MainForm.openFile.FileName = ""
-        MainForm.openFile.Filter = "Text And CSV Documents (*.txt,*.csv)| *.txt;*.csv"
+        MainForm.dlgOpenFile.FileName = ""
+        MainForm.dlgOpenFile.Filter = "Text And CSV Documents (*.txt,*.csv)| *.txt;*.csv"
         ' Cleared first so that cancelling the file dialog leaves it empty and no import starts.
         _importFilePath = String.Empty
-        If MainForm.openFile.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            _importFilePath = MainForm.openFile.FileName
+        If MainForm.dlgOpenFile.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            _importFilePath = MainForm.dlgOpenFile.FileName
         End If
         If ISEmpty(_importFilePath) = False Then
             mobjProcessingDialog = New ProgressDialogController

@@ -291,7 +291,7 @@ Err_Handler:
         If e.Button = MouseButtons.Right Then
             dgvReportViewer.Focus()
             SetMenuFor("Grid", 0, 0)
-            dgvReportViewer.ContextMenuStrip = My.Forms.MainForm.cntMenu
+            dgvReportViewer.ContextMenuStrip = My.Forms.MainForm.mnuContextMenu
             dgvReportViewer.ContextMenuStrip.Show(dgvReportViewer, New Point(e.X, e.Y))
             dgvReportViewer.ContextMenuStrip.Close()
             Exit Sub

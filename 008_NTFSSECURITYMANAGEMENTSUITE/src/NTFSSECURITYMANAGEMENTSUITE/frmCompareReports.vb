@@ -865,7 +865,7 @@ Public Class frmCompareReports
             ' The main form's shared shortcut menu is configured for grid use before it is
             ' attached to and shown on this grid.
             SetMenuFor("Grid", 0.0!, 0.0!)
-            Grd1.ContextMenuStrip = My.Forms.MainForm.ShortcutMenu
+            Grd1.ContextMenuStrip = My.Forms.MainForm.mnuContextMenu
             Grd1.ContextMenuStrip.Show(Grd1, New Drawing.Point(eventArgs.X, eventArgs.Y))
             Grd1.ContextMenuStrip.Close()
 

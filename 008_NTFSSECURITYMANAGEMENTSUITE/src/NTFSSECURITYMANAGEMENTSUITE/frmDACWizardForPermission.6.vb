@@ -95,12 +95,12 @@ Partial Public Class frmDACWizardForPermission
         ' Errors here are only logged, and the user gets no message.
         On Error GoTo EventHandlerForm_Error
 
-        MainForm.OpenUncPathFileDialog.FileName = ""
-        MainForm.OpenUncPathFileDialog.Filter = "Text And CSV Documents (*.txt,*.csv)| *.txt;*.csv"
+        MainForm.dlgOpenFile.FileName = ""
+        MainForm.dlgOpenFile.Filter = "Text And CSV Documents (*.txt,*.csv)| *.txt;*.csv"
         _currentDomainName = String.Empty
         ' _currentDomainName holds the chosen file path here, and Prepare reads it from this
         ' field. Cancelling the dialog leaves it empty, and nothing is imported.
-        If (MainForm.OpenUncPathFileDialog.ShowDialog() = System.Windows.Forms.DialogResult.OK) Then _currentDomainName = MainForm.OpenUncPathFileDialog.FileName
+        If (MainForm.dlgOpenFile.ShowDialog() = System.Windows.Forms.DialogResult.OK) Then _currentDomainName = MainForm.dlgOpenFile.FileName
         If Not ReportHelpers.ISEmpty(_currentDomainName) Then
             mobjProcessingDialog = New ProgressDialogController
             mobjProcessingDialog.DialogCaption = "Importing..."

@@ -687,7 +687,7 @@ ErrHandle:
         If e.Button = Windows.Forms.MouseButtons.Right Then
             Grd1.Focus()
             SetMenuFor("Grid", 0, 0)
-            Grd1.ContextMenuStrip = My.Forms.MainForm.GridContextMenu
+            Grd1.ContextMenuStrip = My.Forms.MainForm.mnuContextMenu
             ' The main form's shared grid menu is first configured by SetMenuFor and then attached
             ' to this grid at the click point.
             Grd1.ContextMenuStrip.Show(Grd1, New System.Drawing.Point(e.X, e.Y))

@@ -388,10 +388,10 @@ Partial Public Class frmManagerPowerSearchWizard
         On Error GoTo ErrorHandler
 
         ' The file name is cleared so the previous choice is not offered again.
-        Global.My.Forms.MainForm.XwLwE.FileName = ""
-        Global.My.Forms.MainForm.XwLwE.Filter = "Text And CSV Documents (*.txt,*.csv)| *.txt;*.csv"
-        If Global.My.Forms.MainForm.XwLwE.ShowDialog = Windows.Forms.DialogResult.OK Then
-            _currentReportPath = Global.My.Forms.MainForm.XwLwE.FileName
+        Global.My.Forms.MainForm.dlgOpenFile.FileName = ""
+        Global.My.Forms.MainForm.dlgOpenFile.Filter = "Text And CSV Documents (*.txt,*.csv)| *.txt;*.csv"
+        If Global.My.Forms.MainForm.dlgOpenFile.ShowDialog = Windows.Forms.DialogResult.OK Then
+            _currentReportPath = Global.My.Forms.MainForm.dlgOpenFile.FileName
             If ReportHelpers.ISEmpty(_currentReportPath) = False Then
                 mobjProcessingDialog = New ProgressDialogController()
                 mobjProcessingDialog.DialogCaption = "Importing..."

@@ -573,11 +573,11 @@ Partial Public Class frmModifyPermissions
 
 
     Private Sub ImportPermissionsClick(ByVal sender As Object, ByVal e As EventArgs)
-        MainForm.ofdSelectFiles.FileName = ""
+        MainForm.dlgOpenFile.FileName = ""
         ' Only .txt files are offered.
-        MainForm.ofdSelectFiles.Filter = "Text Documents (*.txt)|*.txt"
-        If (MainForm.ofdSelectFiles.ShowDialog = DialogResult.OK) Then
-            _importFilePath = MainForm.ofdSelectFiles.FileName
+        MainForm.dlgOpenFile.Filter = "Text Documents (*.txt)|*.txt"
+        If (MainForm.dlgOpenFile.ShowDialog = DialogResult.OK) Then
+            _importFilePath = MainForm.dlgOpenFile.FileName
         End If
         If Not ReportHelpers.ISEmpty(_importFilePath) Then
 

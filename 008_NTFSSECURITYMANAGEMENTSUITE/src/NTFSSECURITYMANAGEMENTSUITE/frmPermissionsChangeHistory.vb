@@ -274,7 +274,7 @@ ErrHandler:
         If e.Button = Windows.Forms.MouseButtons.Right Then
             dgvReportViewer.Focus()
             SetMenuFor("Grid", 0, 0)
-            dgvReportViewer.ContextMenuStrip = MainForm.cms_Reports
+            dgvReportViewer.ContextMenuStrip = MainForm.mnuContextMenu
             dgvReportViewer.ContextMenuStrip.Show(dgvReportViewer, New Point(e.X, e.Y))
             dgvReportViewer.ContextMenuStrip.Close()
         End If

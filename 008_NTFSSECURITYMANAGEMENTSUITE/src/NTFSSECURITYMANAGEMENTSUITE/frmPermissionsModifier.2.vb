@@ -340,7 +340,7 @@ L1:
 				ShowProcessingDialog()
 				' DoEvents lets the tree repaint the torch node before the label is cleared.
 				System.Windows.Forms.Application.DoEvents()
-				My.Forms.MainForm.MessageLabel.Text = ""
+				My.Forms.MainForm.msg.Text = ""
 			End If
 			If _currentNode.Nodes.Item(0).Text = "Searching folders and files..." And _currentNode.Nodes.Item(0).ImageKey = "torch" Then
 				_currentNode.Nodes.Item(0).Remove()
@@ -374,7 +374,7 @@ L1:
 						_currentPath = _currentNode.Text
 						ShowProcessingDialog()
 						System.Windows.Forms.Application.DoEvents()
-						My.Forms.MainForm.MessageLabel.Text = ""
+						My.Forms.MainForm.msg.Text = ""
 					End If
 				End If
 			End If
@@ -402,7 +402,7 @@ L1:
 						_groupFilter = _currentPath
 						ShowProcessingDialog()
 						System.Windows.Forms.Application.DoEvents()
-						My.Forms.MainForm.MessageLabel.Text = ""
+						My.Forms.MainForm.msg.Text = ""
 					End If
 				End If
 			End If
@@ -422,14 +422,14 @@ L1:
 		' A torch first child means this domain's computers have not been listed yet. _isInherited
 		' only changes the third argument.
 		If (_currentNode.FirstNode.ImageKey = "torch") Then
-			My.Forms.MainForm.MessageLabel.Text = "Searching servers in '" & _currentNode.Text & "' domain..."
+			My.Forms.MainForm.msg.Text = "Searching servers in '" & _currentNode.Text & "' domain..."
 			If _isInherited Then
 				FillTreeWithComputersEXForShares(Me.FolderTree, _currentNode, False, "greencomputers", "", True, False, True)
 			Else
 				FillTreeWithComputersEXForShares(Me.FolderTree, _currentNode, True, "greencomputers", "", True, False, True)
 			End If
 			System.Windows.Forms.Application.DoEvents()
-			My.Forms.MainForm.MessageLabel.Text = ""
+			My.Forms.MainForm.msg.Text = ""
 			' The condition reduces to Checked alone, so a checked node ends up unchecked after
 			' its computers load.
 			If _currentNode.Checked AndAlso (_currentNode.Checked Or Not _currentNode.Checked) Then
@@ -446,10 +446,10 @@ L1:
 			If (_currentNode.Nodes.ContainsKey("#USER_NAME#")) Then
 				_currentNode.Nodes.Item("#USER_NAME#").Remove()
 			End If
-			My.Forms.MainForm.MessageLabel.Text = "Searching shares inWorkstations '" & _currentNode.Text & "' ..."
+			My.Forms.MainForm.msg.Text = "Searching shares inWorkstations '" & _currentNode.Text & "' ..."
 			ProcessManualUserServerInput(_currentNode.Parent.Parent.Text & "\" & _currentNode.Text, True, _currentNode, False)
 			System.Windows.Forms.Application.DoEvents()
-			My.Forms.MainForm.MessageLabel.Text = ""
+			My.Forms.MainForm.msg.Text = ""
 		End If
 		If (_currentNode.Tag = "Configured Server" And _currentNode.FirstNode.Tag = "#SHARE#") Then
 			If (_currentNode.Nodes.ContainsKey("#SHARE#")) Then
@@ -458,13 +458,13 @@ L1:
 			If (_currentNode.Nodes.ContainsKey("#USER_NAME#")) Then
 				_currentNode.Nodes.Item("#USER_NAME#").Remove()
 			End If
-			My.Forms.MainForm.MessageLabel.Text = "Searching shares inWorkstations '" & _currentNode.Text & "' ..."
+			My.Forms.MainForm.msg.Text = "Searching shares inWorkstations '" & _currentNode.Text & "' ..."
 			Dim objNodeTobeAdded As String = _currentNode.Name
 			' Configured servers carry their path prefix in Name rather than in an ancestor's
 			' text.
 			ProcessManualUserServerInput(objNodeTobeAdded & "\" & _currentNode.Text, True, _currentNode, False)
 			System.Windows.Forms.Application.DoEvents()
-			My.Forms.MainForm.MessageLabel.Text = ""
+			My.Forms.MainForm.msg.Text = ""
 		End If
 
 		' Unlike the other server cases, this has no placeholder check, so the shares are listed
@@ -477,10 +477,10 @@ L1:
 			If (_currentNode.Nodes.ContainsKey("#USER_NAME#")) Then
 				_currentNode.Nodes.Item("#USER_NAME#").Remove()
 			End If
-			My.Forms.MainForm.MessageLabel.Text = "Searching shares inWorkstations '" & _currentNode.Text & "' ..."
+			My.Forms.MainForm.msg.Text = "Searching shares inWorkstations '" & _currentNode.Text & "' ..."
 			ProcessManualUserServerInput(_currentNode.Parent.Text & "\" & _currentNode.Text, True, _currentNode, True)
 			System.Windows.Forms.Application.DoEvents()
-			My.Forms.MainForm.MessageLabel.Text = ""
+			My.Forms.MainForm.msg.Text = ""
 		End If
 		ContentPanel.Refresh()
 		Catch exp As Exception

@@ -223,10 +223,10 @@ Partial Public Class frmPermissionsModifier
     End Sub
 
     Private Sub OnImportFromFileClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        My.Forms.MainForm.openFileDialog.FileName = ""
-        My.Forms.MainForm.openFileDialog.Filter = "Text Documents (*.txt)|*.txt"
-        If My.Forms.MainForm.openFileDialog.ShowDialog() = DialogResult.OK Then
-            Me._selectedDomain = My.Forms.MainForm.openFileDialog.FileName
+        My.Forms.MainForm.dlgOpenFile.FileName = ""
+        My.Forms.MainForm.dlgOpenFile.Filter = "Text Documents (*.txt)|*.txt"
+        If My.Forms.MainForm.dlgOpenFile.ShowDialog() = DialogResult.OK Then
+            Me._selectedDomain = My.Forms.MainForm.dlgOpenFile.FileName
         End If
         ' _selectedDomain holds the chosen text file path. It is set before the progress dialog,
         ' which is given this form as its DataCollectorObject.

@@ -561,7 +561,7 @@ PROC_ERR:
             Me.Grd1.Focus()
             ' The shared grid menu from MainForm is prepared and attached before it is shown.
             Call SetMenuFor("Grid", 0, 0)
-            Grd1.ContextMenuStrip = MainForm.contextmnugrid
+            Grd1.ContextMenuStrip = MainForm.mnuContextMenu
             Grd1.ContextMenuStrip.Show(Grd1, New Point(e.X, e.Y))
             Grd1.ContextMenuStrip.Close()
         End If

@@ -187,16 +187,16 @@ Partial Public Class frmPowerSearchWizard
 
         ' The file dialog is shared on MainForm, so its file name and filter are reset on each
         ' use.
-        MainForm.dlgCommon.FileName = ""
-		MainForm.dlgCommon.Filter = "Text And CSV Documents (*.txt,*.csv)| *.txt;*.csv"
+        MainForm.dlgOpenFile.FileName = ""
+		MainForm.dlgOpenFile.Filter = "Text And CSV Documents (*.txt,*.csv)| *.txt;*.csv"
 
         ' The field is cleared first so that cancelling the dialog leaves it empty and no import
         ' starts.
         _currentShare = String.Empty
 
-        If MainForm.dlgCommon.ShowDialog() = Windows.Forms.DialogResult.OK Then
+        If MainForm.dlgOpenFile.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ' _currentShare carries the chosen file path to Prepare, which imports it.
-            _currentShare = MainForm.dlgCommon.FileName
+            _currentShare = MainForm.dlgOpenFile.FileName
 		End If
 
 		If Not ISEmpty(_currentShare) Then

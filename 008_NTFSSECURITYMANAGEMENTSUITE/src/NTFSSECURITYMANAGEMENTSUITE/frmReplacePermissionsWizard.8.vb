@@ -111,12 +111,12 @@ Partial Public Class frmReplacePermissionsWizard
 
     Private Sub cmdImportFolderUNCPathFromFile_Click(sender As Object, e As EventArgs) Handles cmdImportFolderUNCPathFromFile.Click
         On Error GoTo ExceptionHandler
-        With MainForm.OFD
+        With MainForm.dlgOpenFile
             ' Cleared so the dialog does not open with the previous file name.
             .FileName = ""
             .Filter = "Text And CSV Documents (*.txt,*.csv)| *.txt;*.csv"
             If .ShowDialog = Windows.Forms.DialogResult.OK Then
-                _importFilePath = MainForm.OFD.FileName
+                _importFilePath = MainForm.dlgOpenFile.FileName
                 ' An empty file name starts no import.
                 If Not ReportHelpers.ISEmpty(_importFilePath) Then
                     mobjProcessingDialog = New ProgressDialogController

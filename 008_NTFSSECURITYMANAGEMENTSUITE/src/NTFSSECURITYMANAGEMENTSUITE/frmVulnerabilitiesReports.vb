@@ -367,7 +367,7 @@ Public Class frmVulnerabilitiesReports
 
             Grd1.Focus()
             ReportHelpers.SetMenuFor("Grid", 0, 0)
-            Grd1.ContextMenuStrip = My.Forms.MainForm.GridContextMenu
+            Grd1.ContextMenuStrip = My.Forms.MainForm.mnuContextMenu
             Grd1.ContextMenuStrip.Show(Grd1, New Point(e.X, e.Y))
             Grd1.ContextMenuStrip.Close()
 

@@ -193,11 +193,11 @@ Partial Public Class frmSVWizard
     ''' </summary>
     Private Sub ImportFolderPathsFromFile(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdImportFolderUNCPathFromFile.Click
         On Error GoTo ERR_HANDLER
-        MainForm.dlgCommonFileDialog.FileName = ""
-        MainForm.dlgCommonFileDialog.Filter = "Text And CSV Documents (*.txt,*.csv)| *.txt;*.csv"
+        MainForm.dlgOpenFile.FileName = ""
+        MainForm.dlgOpenFile.Filter = "Text And CSV Documents (*.txt,*.csv)| *.txt;*.csv"
         _importFilePath = String.Empty
-        If MainForm.dlgCommonFileDialog.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            _importFilePath = MainForm.dlgCommonFileDialog.FileName
+        If MainForm.dlgOpenFile.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+            _importFilePath = MainForm.dlgOpenFile.FileName
         End If
 
         If Not NtfsSecurityReports.ReportHelpers.ISEmpty(_importFilePath) Then

@@ -7,7 +7,6 @@ Partial Friend Class MainForm
     Inherits System.Windows.Forms.Form
 
 
-    Public WithEvents custom As System.Windows.Forms.ToolStripStatusLabel
     Public WithEvents fennodexProgBar As System.Windows.Forms.DataGridView
 
     Public Sub SetDataAvailableforReportViewer(ByRef ABFlag As Boolean)
@@ -24,6 +23,15 @@ ErrHandler:
     End Sub
     Public Sub SetCustomized(ByRef ABFilteredFlag As Boolean)
         custom.Visible = ABFilteredFlag
+    End Sub
+    Public Sub SetFiltered(ByRef ABFilteredFlag As Boolean)
+        _filterApplied = ABFilteredFlag
+        filterStatus.Visible = ABFilteredFlag
+    End Sub
+    Public Sub SetDataAvailable(ByRef ABDataFlag As Boolean)
+        ' The grid menu's export entries act on the active report's data.
+        MnuPopupExport.Enabled = ABDataFlag
+        MnuPopupPowerExport.Enabled = ABDataFlag
     End Sub
     Private Sub PositionProgressGrid(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs)
         ' The grid is moved only while a filter is applied. It sits 214 px left of the status

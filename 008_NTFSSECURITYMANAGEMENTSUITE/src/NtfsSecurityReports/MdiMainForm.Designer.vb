@@ -33,7 +33,7 @@ Partial Class MainForm
         Me.WarningLabel = New System.Windows.Forms.ToolStripStatusLabel()
         Me.filterStatus = New System.Windows.Forms.ToolStripStatusLabel()
         Me.custom = New System.Windows.Forms.ToolStripStatusLabel()
-        Me.MessageLabel = New System.Windows.Forms.ToolStripStatusLabel()
+        Me.msg = New System.Windows.Forms.ToolStripStatusLabel()
         Me.ProgressLabel = New System.Windows.Forms.ToolStripStatusLabel()
         Me.SmallIconImages = New System.Windows.Forms.ImageList(Me._components)
         Me.LargeIconImages = New System.Windows.Forms.ImageList(Me._components)
@@ -154,7 +154,7 @@ Partial Class MainForm
         'SbrMain
         '
         Me.SbrMain.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.SbrMain.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.WarningLabel, Me.filterStatus, Me.custom, Me.MessageLabel, Me.ProgressLabel})
+        Me.SbrMain.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.WarningLabel, Me.filterStatus, Me.custom, Me.msg, Me.ProgressLabel})
         Me.SbrMain.Location = New System.Drawing.Point(0, -2)
         Me.SbrMain.Name = "SbrMain"
         Me.SbrMain.Size = New System.Drawing.Size(745, 22)
@@ -214,17 +214,17 @@ Partial Class MainForm
         Me.custom.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.custom.Visible = False
         '
-        'MessageLabel
+        'msg
         '
-        Me.MessageLabel.AutoSize = False
-        Me.MessageLabel.BackColor = System.Drawing.SystemColors.ButtonFace
-        Me.MessageLabel.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.MessageLabel.Margin = New System.Windows.Forms.Padding(0)
-        Me.MessageLabel.Name = "msg"
-        Me.MessageLabel.Size = New System.Drawing.Size(300, 22)
-        Me.MessageLabel.Tag = "msg"
-        Me.MessageLabel.Text = " Displaying Reports"
-        Me.MessageLabel.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.msg.AutoSize = False
+        Me.msg.BackColor = System.Drawing.SystemColors.ButtonFace
+        Me.msg.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.msg.Margin = New System.Windows.Forms.Padding(0)
+        Me.msg.Name = "msg"
+        Me.msg.Size = New System.Drawing.Size(300, 22)
+        Me.msg.Tag = "msg"
+        Me.msg.Text = " Displaying Reports"
+        Me.msg.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
         '
         'ProgressLabel
         '

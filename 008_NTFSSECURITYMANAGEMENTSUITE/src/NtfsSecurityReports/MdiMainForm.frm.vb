@@ -137,7 +137,7 @@ Partial Class MainForm
         fennodexProgBarR.Left = SbrMain.Width - 284
 
         fennodexProgBarR.Visible = True
-        MessageLabel.Visible = True
+        msg.Visible = True
 
         ' Brought to the front so the status strip does not cover the grid.
         fennodexProgBarR.BringToFront()
@@ -155,8 +155,8 @@ Partial Class MainForm
 
         ProgressLabel.Visible = False
 
-        MessageLabel.Text = ""
-        MessageLabel.Visible = False
+        msg.Text = ""
+        msg.Visible = False
 
         SbrMain.Refresh()
 
@@ -180,7 +180,7 @@ Partial Class MainForm
         If ActiveMdiChild Is Nothing Then Exit Sub 'No Active Child, exit the Sub
 
         'Check if Machine has a printer attached
-        If _autoHideEnabled = 0 Then
+        If ISPrinterAvailable = 0 Then
             MsgBox("Unable to show preview as no printer is attached to this system.", vbExclamation, GStr_MsgCap)
             Exit Sub
         End If
@@ -240,7 +240,7 @@ Partial Class MainForm
         If ActiveMdiChild Is Nothing Then Exit Sub 'No Active Child, exit the Sub
 
         'Check if Machine has a printer attached
-        If _autoHideEnabled = 0 Then
+        If ISPrinterAvailable = 0 Then
             MsgBox("Unable to print as no printer is attached to this system.", vbExclamation, GStr_MsgCap)
             Exit Sub
         End If

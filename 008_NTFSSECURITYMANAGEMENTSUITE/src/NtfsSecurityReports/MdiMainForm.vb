@@ -19,7 +19,7 @@ Partial Friend Class MainForm
     Public WithEvents WarningLabel As System.Windows.Forms.ToolStripStatusLabel
     Public WithEvents filterStatus As System.Windows.Forms.ToolStripStatusLabel
     Public WithEvents custom As System.Windows.Forms.ToolStripStatusLabel
-    Public WithEvents MessageLabel As System.Windows.Forms.ToolStripStatusLabel
+    Public WithEvents msg As System.Windows.Forms.ToolStripStatusLabel
     Public WithEvents ProgressLabel As System.Windows.Forms.ToolStripStatusLabel
     Public WithEvents SbrMain As System.Windows.Forms.StatusStrip
     Public WithEvents SmallIconImages As System.Windows.Forms.ImageList
@@ -28,11 +28,11 @@ Partial Friend Class MainForm
     Public WithEvents ImgEvent As System.Windows.Forms.ImageList
     Public CdlgPrint As System.Windows.Forms.PrintDialog
     Public WithEvents ImgPolicy As System.Windows.Forms.ImageList
-    Friend WithEvents hlpHelpProvider As System.Windows.Forms.HelpProvider
-    Friend WithEvents dlgOpenFileDialog As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents hlpProvider As System.Windows.Forms.HelpProvider
+    Friend WithEvents dlgOpenFile As System.Windows.Forms.OpenFileDialog
     Friend WithEvents img As System.Windows.Forms.ImageList
     Friend WithEvents sbrPanel As System.Windows.Forms.Panel
-    Friend WithEvents FileSystemWatcher1 As System.IO.FileSystemWatcher
+    Friend WithEvents fswWatcher As System.IO.FileSystemWatcher
     Friend WithEvents ImgListTvw As System.Windows.Forms.ImageList
     Friend WithEvents iml16by16BMPbackup As System.Windows.Forms.ImageList
     Friend WithEvents img16by16 As System.Windows.Forms.ImageList
@@ -53,7 +53,7 @@ Partial Friend Class MainForm
     Friend WithEvents cmnuActionOpen As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents cmnuActionAutoHide As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents cmnuActionClose As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents CMenuForActonPane As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents CMenuForActionPane As System.Windows.Forms.ContextMenuStrip
     Friend WithEvents pbDown As System.Windows.Forms.PictureBox
     Friend WithEvents pbUP As System.Windows.Forms.PictureBox
     Friend WithEvents fraStandardAction As System.Windows.Forms.Panel
@@ -75,7 +75,7 @@ Partial Friend Class MainForm
     Public Const MODULE_NAME As String = "NTFSSecurityManagementSuite-MDIArk"
 
     Private _actionPaneVisible As Boolean
-    Private _autoHideEnabled As Boolean
+    Public ISPrinterAvailable As Boolean
     Private _filterApplied As Boolean
     Private _autoHideEnabled2 As Boolean
     Private _isLoading As Boolean
