@@ -85,7 +85,7 @@ Namespace My
                         ADConnectionManager.DisplayModules = mGlob.ModulesToDisplay.ShowSpecified
                 End Select
 
-                StartupModule.CheckEval(False, "NTFS Security Auditor", "4.1.0")
+                mGlob.CheckEval(False, "NTFS Security Auditor", "4.1.0")
 
                 ' This runs after the backend Select above, so an expired evaluation overrides a
                 ' SQL Server choice from the settings file and forces the local file database.
@@ -102,10 +102,10 @@ Namespace My
                 ' lblnConnected is passed into FindDatabase above and read after it. False means
                 ' SQL Server authentication with the password stored for that user name.
                 If lblnConnected = False Then
-                    ADConnectionManager.CurrentAuthMode = NTFSSecurityManagementSuite.DatabaseAuthMode.SQL_SERVER_AUTHENTICATION
+                    ADConnectionManager.CurrentAuthMode = ReportHelpers.AuthenticationMode2.SQLAuthentication
                     ADConnectionManager.SQLServerUserPassword = ProfileManagment.GetPasswordForProfile(ADConnectionManager.SQLServerUserName)
                 Else
-                    ADConnectionManager.CurrentAuthMode = NTFSSecurityManagementSuite.DatabaseAuthMode.WINDOWS_AUTHENTICATION
+                    ADConnectionManager.CurrentAuthMode = ReportHelpers.AuthenticationMode2.WindowsAuthentication
                 End If
 
                 ' For SQL Server with SQL authentication, a missing server name, user name or

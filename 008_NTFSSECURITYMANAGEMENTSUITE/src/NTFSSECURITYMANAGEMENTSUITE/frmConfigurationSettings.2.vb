@@ -122,7 +122,7 @@ Partial Class frmConfigurationSettings
             ' domain-settings change check runs and the database restarts below are skipped in
             ' this call, even if the storage type changed.
             If _nodeKeys IsNot Nothing AndAlso _nodeKeys.Count > 0 Then
-                NtfsSecurityReports.StartupModule.CheckEval(False, "NTFS Change Auditor", "2.0.0")
+                NtfsSecurityReports.mGlob.CheckEval(False, "NTFS Change Auditor", "2.0.0")
                 If Not (mGlob.gblnEvalExpired Or IsNothing(Trim(mGlob.gstrLicenseType))) Then
                     _profileRecords = New NtfsSecurityReports.AlertSettingsNotifier(NtfsSecurityReports.AppConstants.SettingsSection.DomainSettings)
                     If _profileRecords IsNot Nothing Then

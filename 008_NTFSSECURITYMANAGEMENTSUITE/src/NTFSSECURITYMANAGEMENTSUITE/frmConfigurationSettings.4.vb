@@ -482,15 +482,15 @@ Partial Public Class frmConfigurationSettings
     Sub EnableDatabaseOptions()
         ' The result of CheckEval is read through the shared gblnEvalExpired and gstrLicenseType
         ' globals. Each result must be tested before the next CheckEval call overwrites them.
-        StartupModule.CheckEval(False, "NTFS Security Manager", "3.1.0")
+        mGlob.CheckEval(False, "NTFS Security Manager", "3.1.0")
         If gblnEvalExpired Or IsNothing(Trim(gstrLicenseType)) Then
             Call RemoveNodeByTag(trvSettings.Nodes, MDB_NODE)
         End If
-        StartupModule.CheckEval(False, "NTFS Security Auditor", "4.1.0")
+        mGlob.CheckEval(False, "NTFS Security Auditor", "4.1.0")
         If gblnEvalExpired Or IsNothing(Trim(gstrLicenseType)) Then
             Call RemoveNodeByTag(trvSettings.Nodes, SQL_NODE)
         End If
-        StartupModule.CheckEval(False, "NTFS Change Auditor", "2.0.0")
+        mGlob.CheckEval(False, "NTFS Change Auditor", "2.0.0")
         If gblnEvalExpired Or IsNothing(Trim(gstrLicenseType)) Then
             Call RemoveNodeByTag(trvSettings.Nodes, "ntfscanode")
         End If

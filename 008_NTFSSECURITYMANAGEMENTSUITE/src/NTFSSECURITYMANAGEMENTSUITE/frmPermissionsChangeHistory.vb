@@ -190,7 +190,7 @@ Public Class frmPermissionsChangeHistory
                 Report_Main = Nothing
                 FileStruct = Nothing
                 collection = Nothing
-                StartupModule.CheckEval(False, NTFSSecurityManagementSuiteCommon.mVariables.gstrCurrentModuleName, NTFSSecurityManagementSuiteCommon.mVariables.gstrCurrentModuleVersion)
+                mGlob.CheckEval(False, NTFSSecurityManagementSuiteCommon.mVariables.gstrCurrentModuleName, NTFSSecurityManagementSuiteCommon.mVariables.gstrCurrentModuleVersion)
                 collection = New Dictionary(Of String, String)
                 With collection
                     .Add("Report Name", ReportHeaderName)

@@ -31,8 +31,8 @@ Namespace NtfsSecurityReports
 		Private Sub cmdActivate_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdActivate.Click
 			' Both products are checked before the panel is rebuilt, because ShowLicenseInfo reads
 			' the shared license values after these calls.
-			StartupModule.CheckEval(True, "NTFS Security Auditor", "4.1.0")
-			StartupModule.CheckEval(True, "NTFS Security Manager", "3.1.0")
+			mGlob.CheckEval(True, "NTFS Security Auditor", "4.1.0")
+			mGlob.CheckEval(True, "NTFS Security Manager", "3.1.0")
 			ShowLicenseInfo()
 		End Sub
 		

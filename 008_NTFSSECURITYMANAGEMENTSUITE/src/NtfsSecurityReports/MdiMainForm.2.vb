@@ -33,7 +33,7 @@ ErrHandler:
         MnuPopupExport.Enabled = ABDataFlag
         MnuPopupPowerExport.Enabled = ABDataFlag
     End Sub
-    Private Sub PositionProgressGrid(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs)
+    Private Sub PositionProgressGrid(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles SbrMain.Resize
         ' The grid is moved only while a filter is applied. It sits 214 px left of the status
         ' strip's right edge and 3 px above its top; a strip 800 wide gives Left 586.
         If _filterApplied = True Then
@@ -48,7 +48,7 @@ ErrHandler:
     ''' On Error Resume Next lets every cleanup step run even if an earlier one fails. For example,
     ''' Kill raises an error when no .ark file matches, and the later steps still run.
     ''' </summary>
-    Private Sub HandleFormClosed(ByVal eventSender As Object, ByVal eventArgs As FormClosedEventArgs)
+    Private Sub HandleFormClosed(ByVal eventSender As Object, ByVal eventArgs As FormClosedEventArgs) Handles Me.FormClosed
         On Error Resume Next
         StartupModule.GObj_DataHandler = Nothing
         Dim TempFolder As String = String.Empty
@@ -80,7 +80,7 @@ ErrHandler:
         ' Each item must have at least a second column, since SubItems(1) supplies the version.
         ' The ribbon tab key is "<name> v<version>", e.g. "Audit v2.0".
         For Each lvItem In Modules.Items
-            StartupModule.CheckEval(False, lvItem.Text, lvItem.SubItems(1).Text)
+            mGlob.CheckEval(False, lvItem.Text, lvItem.SubItems(1).Text)
             ' DisplayModules decides whether a module that fails the check has its tab disabled or
             ' hidden. The same test drives both branches.
             If ADConnectionManager.DisplayModules = DisplayType.DisableTabs Then

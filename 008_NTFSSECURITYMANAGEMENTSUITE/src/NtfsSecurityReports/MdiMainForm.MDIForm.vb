@@ -104,7 +104,7 @@ Partial Friend Class MainForm
 
     End Sub
 
-    Private Sub RunPermissionPowerSearch()
+    Private Sub RunPermissionPowerSearch(ByVal ACEType As String)
         Dim ri As BuiltinReportSelectionInfo = Nothing
         Dim cmnsi As NTFSSecurityManagementSuiteCommon.AuditInfoSelection = Nothing
 
@@ -121,7 +121,7 @@ Partial Friend Class MainForm
             ' This shared flag is set before the wizard and is not reset here, even on cancel.
             ReportHelpers.IsSearchReport = True
 
-            pswizard = New frmPowerSearchWizard("ACL")
+            pswizard = New frmPowerSearchWizard(ACEType)
             ' Same cancel-by-default rule as the vulnerabilities wizard.
             ri.IsDialogCancelled = True
             pswizard.BRSelectionInfoObject = ri

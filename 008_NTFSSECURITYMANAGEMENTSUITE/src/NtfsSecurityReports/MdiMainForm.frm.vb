@@ -82,7 +82,7 @@ Partial Class MainForm
         LayoutMdi(MdiLayout.TileVertical)
     End Sub
 
-    Private Sub OnFilterStatusLabelClick(sender As System.Object, e As System.EventArgs)
+    Private Sub OnFilterStatusLabelClick(sender As System.Object, e As System.EventArgs) Handles filterStatus.Click, custom.Click
 
         Dim TmpSBR As System.Windows.Forms.ToolStripStatusLabel
         Dim TestStr As String
@@ -298,13 +298,13 @@ Partial Class MainForm
 
 
         If Not ActiveMdiChild Is Nothing Then
-            SyncActiveChild()
+            ReportHelpers.SetStatus()
         End If
 
         If _actionPaneVisible = True Then
             Exit Sub
         End If
-        ' The flag makes everything below run only on the first call, while SyncActiveChild above
+        ' The flag makes everything below run only on the first call, while SetStatus above
         ' still runs on every call.
         _actionPaneVisible = True
 
@@ -352,26 +352,26 @@ Partial Class MainForm
 
 
     End Sub
-    Private Sub ForwardToReportRefresh(sender As System.Object, e As System.EventArgs)
+    Private Sub ForwardToReportRefresh(sender As System.Object, e As System.EventArgs) Handles MnuPopupRefresh.Click
         ' MnuPopupRefresh is passed as the sender so the refresh handler runs as if called from
         ' that menu item.
         MnuReportRefresh_Click(MnuPopupRefresh, New System.EventArgs())
     End Sub
 
 
-    Public Sub MnuPopupCustomize_Click(eventSender As Object, eventArgs As EventArgs)
+    Public Sub MnuPopupCustomize_Click(eventSender As Object, eventArgs As EventArgs) Handles MnuPopupCustomize.Click
 
     End Sub
 
-    Public Sub MnuPopupExport_Click(eventSender As Object, eventArgs As EventArgs)
+    Public Sub MnuPopupExport_Click(eventSender As Object, eventArgs As EventArgs) Handles MnuPopupExport.Click
         Export()
     End Sub
 
-    Public Sub MnuPopupFilter_Click(eventSender As Object, eventArgs As EventArgs)
+    Public Sub MnuPopupFilter_Click(eventSender As Object, eventArgs As EventArgs) Handles MnuPopupFilter.Click
 
     End Sub
 
-    Public Sub MnuPopupPowerExport_Click(eventSender As Object, eventArgs As EventArgs)
+    Public Sub MnuPopupPowerExport_Click(eventSender As Object, eventArgs As EventArgs) Handles MnuPopupPowerExport.Click
         frmScheduleTask.ShowDialog()
     End Sub
 
@@ -383,7 +383,7 @@ Partial Class MainForm
     ''' The pane moves 40 pixels per tick. _isLoading True opens it and False closes it. Opening
     ''' from 0 goes 40, 80 ... 240, 280 and then stops, because 240 is still below 243.
     ''' </summary>
-    Private Sub OnActionPaneTick(sender As System.Object, e As System.EventArgs)
+    Private Sub OnActionPaneTick(sender As System.Object, e As System.EventArgs) Handles tmrAction.Tick
 
         If _autoHideEnabled2 = True Then
 
@@ -421,18 +421,18 @@ Partial Class MainForm
     End Sub
 
 
-    Private Sub picExplorerBarTB_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub picExplorerBarTB_Click(sender As System.Object, e As System.EventArgs) Handles pbAutoHide.Click
 
         ' _autoHideEnabled2 True means unpinned (auto-hide). The new mode is saved so it applies
         ' next time.
         If _autoHideEnabled2 = True Then
             _autoHideEnabled2 = False
-            picExplorerBar.Image = picPinnedImage.Image
-            picExplorerBarTB.Visible = False
+            pbAutoHide.Image = pbHideON.Image
+            tbAction.Visible = False
         Else
             _autoHideEnabled2 = True
-            picExplorerBarTB.Visible = True
-            picExplorerBar.Image = picUnpinnedImage.Image
+            tbAction.Visible = True
+            pbAutoHide.Image = pbHideOFF.Image
         End If
 
 
@@ -444,7 +444,7 @@ Partial Class MainForm
     ''' Each hover change reverses the slide direction and restarts the timer, but only in auto-hide
     ''' mode; a pinned pane never slides.
     ''' </summary>
-    Private Sub OnPaneHoverChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub OnPaneHoverChanged(sender As System.Object, e As System.EventArgs) Handles fraActionPane.MouseEnter, fraActionPane.MouseLeave
         If _autoHideEnabled2 = True Then
             If _isLoading = True Then
                 _isLoading = False
@@ -456,15 +456,15 @@ Partial Class MainForm
         End If
     End Sub
 
-    Private Sub OnTreeNodeActivated(sender As System.Object, e As System.EventArgs)
+    Private Sub OnTreeNodeActivated(sender As System.Object, e As System.EventArgs) Handles TvwActionStandard.DoubleClick
 
         ' Runs the action only when a node is selected.
         If Not TvwActionStandard.SelectedNode Is Nothing Then
-            mnuActionExecute_Click(mnuActionExecute, New System.EventArgs())
+            mnuActionExecute_Click(cmnuActionOpen, New System.EventArgs())
         End If
     End Sub
 
-    Private Sub OnTreeKeyDown(sender As System.Object, e As System.Windows.Forms.KeyEventArgs)
+    Private Sub OnTreeKeyDown(sender As System.Object, e As System.Windows.Forms.KeyEventArgs) Handles TvwActionStandard.KeyDown
 
 
         If e.KeyData = Windows.Forms.Keys.Enter Then
@@ -473,7 +473,7 @@ Partial Class MainForm
         End If
     End Sub
 
-    Private Sub OnTreeNodeClicked(sender As System.Object, e As System.Windows.Forms.TreeNodeMouseClickEventArgs)
+    Private Sub OnTreeNodeClicked(sender As System.Object, e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles TvwActionStandard.NodeMouseClick
 
     End Sub
 

@@ -25,7 +25,7 @@ Partial Module ReportHelpers
             LockWindowUpdate(0)
             ' CheckEval is called before gFennodexEvalType is read, so the evaluation flag reflects
             ' that check.
-            StartupModule.CheckEval(False, gstrCurrentModuleName, gstrCurrentModuleVersion)
+            mGlob.CheckEval(False, gstrCurrentModuleName, gstrCurrentModuleVersion)
             If gFennodexEvalType = FENNODEXEvalType.EvalType Then
                 bEvalVerion = True
             Else
@@ -216,7 +216,7 @@ Partial Module ReportHelpers
         Try
             ' CheckEval is called before gFennodexEvalType is read, as in
             ' ExportReportUsingReportServices.
-            StartupModule.CheckEval(False, gstrCurrentModuleName, gstrCurrentModuleVersion)
+            mGlob.CheckEval(False, gstrCurrentModuleName, gstrCurrentModuleVersion)
             If gFennodexEvalType = FENNODEXEvalType.EvalType Then
                 bEvalVerion = True
             Else

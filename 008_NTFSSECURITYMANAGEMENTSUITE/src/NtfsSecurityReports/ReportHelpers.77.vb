@@ -91,7 +91,7 @@ Partial Module ReportHelpers
         strLicensingMode = ""
         Try
 
-            StartupModule.CheckEval(False, "NTFS Change Auditor", "2.0.0")
+            mGlob.CheckEval(False, "NTFS Change Auditor", "2.0.0")
 
 
             If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Time Then
@@ -181,7 +181,7 @@ Partial Module ReportHelpers
         strLicensingMode = ""
         Try
 
-            StartupModule.CheckEval(False, "NTFS Change Auditor", "2.0.0")
+            mGlob.CheckEval(False, "NTFS Change Auditor", "2.0.0")
 
 
             If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Time Then
@@ -257,7 +257,7 @@ Partial Module ReportHelpers
         Dim _LicenseType As String
         Dim objMain As Pelvera.ReportServices.Main = Nothing
         Try
-            StartupModule.CheckEval(False, "NTFS Change Auditor", "2.0.0")
+            mGlob.CheckEval(False, "NTFS Change Auditor", "2.0.0")
             If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Time Then
                 IsEvaluation = True
             Else
@@ -343,7 +343,7 @@ Partial Module ReportHelpers
         Dim _LicenseType As String
         Dim objMain As Pelvera.ReportServices.Main = Nothing
         Try
-            StartupModule.CheckEval(False, "NTFS Change Auditor", "2.0.0")
+            mGlob.CheckEval(False, "NTFS Change Auditor", "2.0.0")
 
             If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Time Then
                 IsEvaluation = True

@@ -55,7 +55,7 @@ Friend Class frmSplash
     Private Sub GetModuleInfo(ByVal strProductName As String, ByVal strProductKey As String)
         ' This runs before the mGlob licence fields below are read, so they describe the current
         ' module.
-        StartupModule.CheckEval(False, strProductName, strProductKey)
+        mGlob.CheckEval(False, strProductName, strProductKey)
         '
         ' Add a CRLF if necessary.
         '

@@ -1,0 +1,138 @@
+Imports NTFSSecurityManagementSuiteCommon
+Imports NTFSSecurityManagementSuiteCommon.mGlob
+
+Namespace NtfsSecurityReports
+Partial Friend Class MainForm
+    Inherits System.Windows.Forms.Form
+
+    ''' <summary>
+    ''' The ribbon is created here and nowhere else. Where WPF is missing (Mono) this call fails
+    ''' before the first line runs; Load logs it and the window opens without the ribbon.
+    ''' </summary>
+    Private Sub CreateRibbonHost()
+        wpfAddressCtrl = New NTFSSuiteRibbon.UserControl1
+        _addressBarHost = New System.Windows.Forms.Integration.ElementHost
+        _addressBarHost.Dock = DockStyle.Top
+        _addressBarHost.Height = 140
+        _addressBarHost.Child = wpfAddressCtrl
+        Me.Controls.Add(_addressBarHost)
+        AddHandler wpfAddressCtrl.OnButtonClick, AddressOf OnRibbonButtonClick
+    End Sub
+
+    Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Try
+            CreateRibbonHost()
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, MODULE_NAME, "CreateRibbonHost")
+        End Try
+    End Sub
+
+    Private Sub MainForm_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+        Try
+            ActivateMDIForm()
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, MODULE_NAME, "ActivateMDIForm")
+        End Try
+    End Sub
+
+    Private Sub OnRibbonButtonClick(ByVal sender As Object, ByVal args As NTFSSuiteRibbon.UserControl1.MyControlEventArgs)
+        RunRibbonTask(args.TaskName)
+    End Sub
+
+    ''' <summary>
+    ''' Runs the job of one ribbon task name. Tab names, "Collapsed" and "Expanded" only change the
+    ''' ribbon's layout and run nothing.
+    ''' </summary>
+    Public Sub RunRibbonTask(ByVal TaskName As String)
+        Select Case TaskName
+            Case "ManageSharePermissions"
+                ManageSharePermissions()
+            Case "GrantPermissions"
+                GrantPermissions()
+            Case "RevokePermissions"
+                RevokePermissions()
+            Case "CopyPermissions"
+                CopyPermissions()
+            Case "CopyAccountPermissions"
+                ReplacePermissions()
+            Case "ModifyPermissions"
+                ModifyPermissions()
+            Case "ApplyCAP"
+                ApplyCentralAccessPolicy()
+            Case "RevokeCAP"
+                RevokeCentralAccessPolicy()
+            Case "PermissionsHistory"
+                ShowPermissionChangeHistory()
+            Case "CAPHistory"
+                ShowCapHistory()
+            Case "SavedTemplates"
+                OpenSavedTemplates()
+            Case "DACReports"
+                ShowDacReports()
+            Case "ScheduledTasksManager"
+                RunToolCommand("scheduledtasks")
+            Case "ScheduledTasks"
+                RunToolCommand("schedule")
+            Case "PowerExportPermissionsReport", "PowerExportResouceReport"
+                RunToolCommand("standardreports")
+            Case "ConfigurationSettings"
+                ShowConfigurationSettings()
+            Case "ScanProfileComputers"
+                OpenScanProfiles()
+            Case "ScanProfileUsers"
+                OpenUserProfiles()
+            Case "ScanProfileShares"
+                OpenShareProfiles()
+            Case "BuitinPermissionsReport"
+                ShowStandardDomainReport()
+            Case "BuiltinResourcesReport"
+                ShowStandardResourcesReport()
+            Case "PermissionPowerSearch"
+                RunPermissionPowerSearch("ACL")
+            Case "DACLPowerSearch"
+                RunPermissionPowerSearch("DACL")
+            Case "SACLPowerSearch"
+                RunPermissionPowerSearch("SACL")
+            Case "SecurityVulnerabilities"
+                RunSecurityVulnerabilitiesReport()
+            Case "AboutNTFSSecurityManagementSuite"
+                AboutNTFSSecurityManagementSuite()
+            Case "Help"
+                mnuHelpContents_Click(Me, System.EventArgs.Empty)
+            Case "Exit"
+                MnuExit()
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' Opens the report flow of the action-pane node: its own Tag or its parent's names the
+    ''' group (BR built-in, DR/dacrpt DAC, SV/svrpt security vulnerabilities).
+    ''' </summary>
+    Private Sub mnuActionExecute_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles cmnuActionOpen.Click, cmdOpen.Click
+        If TvwActionStandard.SelectedNode Is Nothing Then Exit Sub
+        Select Case CStr(TvwActionStandard.SelectedNode.Tag)
+            Case "BR"
+                ShowStandardDomainReport()
+            Case "DR", "dacrpt"
+                ShowDacReports()
+            Case "SV", "svrpt"
+                RunSecurityVulnerabilitiesReport()
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' Exports the active report's grid through the export options dialog.
+    ''' </summary>
+    Private Sub Export()
+        Dim objExportSettings As New NTFSSecurityManagementSuiteCommon.ExportSettingsInfo
+        If ActiveMdiChild Is Nothing Then Exit Sub
+        objExportSettings.Grd = CObj(ActiveMdiChild).Grd1
+        objExportSettings.ParentForm = ActiveMdiChild
+        objExportSettings.ReportName = ActiveMdiChild.Text
+        objExportSettings.ReportGenerateDate = Date.Now.ToString()
+        objExportSettings.ApplicationDirectoryPath = CurrentPath("", True)
+        ReportHelpers.ExportReportsUsingCustomExport(objExportSettings)
+    End Sub
+
+End Class
+End Namespace
