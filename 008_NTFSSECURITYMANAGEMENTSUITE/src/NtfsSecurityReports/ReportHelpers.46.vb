@@ -379,7 +379,6 @@ ErrorHandler:
 
     ''-- APIs
 
-    Public Declare Function LockWindowUpdate Lib "user32" (ByVal hwndLock As Integer) As Integer
 
 End Module
 End Namespace

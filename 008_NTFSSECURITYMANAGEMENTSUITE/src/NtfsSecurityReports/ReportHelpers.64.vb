@@ -3,7 +3,6 @@ Imports NTFSSecurityManagementSuiteCommon
 Namespace NtfsSecurityReports
 Partial Module ReportHelpers
 
-    Public Const [PERMISSION_MANAGER] As String = "Permission Manager"
 
     Public Function GetSelectedAccountsForGrant(ByRef strReportName As String) As List(Of String)
         '--------------------------------------------------------------------------
