@@ -49,17 +49,17 @@ Partial Friend Class PowerExportForm
         ' nothing, and 7 reads idle time.
         Select Case schedule.ScheduleType
             Case 0
-                scheduler.GetDaysInterval(details.m_varvnInterval)
+                schedule.GetDaysInterval(details.m_varvnInterval)
             Case 1
-                scheduler.GetWeekInfo(interval, maxValue)
+                schedule.GetWeekInfo(interval, maxValue)
                 details.m_varvnInterval = interval
                 details.m_varvmsMax = maxValue
             Case 2
-                scheduler.GetMonthlyDateInfo(interval, monthsSel)
+                schedule.GetMonthlyDateInfo(interval, monthsSel)
                 details.m_varvnInterval = interval
                 details.m_varMonthsSel = monthsSel
             Case 3
-                scheduler.GetMonthlyDOWInfo(runWeek, weekDays, monthsSel)
+                schedule.GetMonthlyDOWInfo(runWeek, weekDays, monthsSel)
                 details.m_lRunWeek = runWeek
                 details.m_lWeekDays = weekDays
                 details.m_varMonthsSel = monthsSel
@@ -70,7 +70,7 @@ Partial Friend Class PowerExportForm
             Case 7
                 ' The second idle-time output reuses the monthsSel variable but is stored in
                 ' m_varvmsMax, not m_varMonthsSel.
-                scheduler.GetTaskIdleTime(interval, monthsSel)
+                job.GetTaskIdleTime(interval, monthsSel)
                 details.m_varvnInterval = interval
                 details.m_varvmsMax = monthsSel
         End Select
@@ -83,7 +83,7 @@ Partial Friend Class PowerExportForm
                 details.m_strEndDate = Format(schedule.EndDate, "MM/dd/yyyy")
                 details.m_strStartTime = schedule.StartTime
                 details.m_blnEndDate = (schedule.EndDate <> "")
-                scheduler.GetRepeatTask(repeatCount, repeatDuration, repeatEnd)
+                schedule.GetRepeatTask(repeatCount, repeatDuration, repeatEnd)
                 details.m_varRepeatCnt = repeatCount
                 details.m_varRepeatDur = repeatDuration
                 ' Repeat counts as on only when both count and duration are nonzero.
