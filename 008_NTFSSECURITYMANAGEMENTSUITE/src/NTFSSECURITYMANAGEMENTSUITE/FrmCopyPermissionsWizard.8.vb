@@ -376,7 +376,7 @@ Partial Public Class FrmCopyPermissionsWizard
                 ' This runs after the connection is closed, whenever the open succeeded, even if
                 ' the recordset could not be opened. It marks the host input for strScanProfile as
                 ' coming from the network.
-                Call ReportHelpers.SavePermissionReportHostInputOption(strScanProfile, AppConstants.HostInputSource.HostInputOptionFromNetwork, Nothing, vbNullString, 0, True, strReportID)
+                Call ReportHelpers.SavePermissionReportHostInputOption(strScanProfile, NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork, Nothing, vbNullString, 0, True, strReportID)
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmCopyPermissionWizard", "AddServersForPermissionsReportsInDBInteractive")

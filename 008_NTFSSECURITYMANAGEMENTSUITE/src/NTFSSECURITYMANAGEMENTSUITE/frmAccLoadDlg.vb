@@ -575,7 +575,7 @@ Public Class frmAccLoadDlg
             StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
             objPPError = New NTFSAuditorManager.Enumerator
             objPPError.GObj_DataHandler = StartupModule.GObj_DataHandler
-            objPPError.ConnectionMGRObject = AppConstants.gobjConnectionMGR
+            objPPError.ConnectionMGRObject = NTFSSecurityManagementSuiteCommon.mVariables.gobjConnectionMGR
             objPPError.PermissionsReportFolderNameWindowHandle = Me.Handle.ToInt32
             If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB Then
                 StartupModule.GObj_DataHandler.CheckDb("Enumerator")

@@ -66,7 +66,7 @@ Public Class frmAccountFilter
 
             objEnum = New NTFSAuditorManager.Enumerator
             objEnum.GObj_DataHandler = StartupModule.GObj_DataHandler
-            objEnum.ConnectionMGRObject = AppConstants.gobjConnectionMGR
+            objEnum.ConnectionMGRObject = NTFSSecurityManagementSuiteCommon.mVariables.gobjConnectionMGR
             ' The window handle is passed as a 32-bit integer.
             objEnum.PermissionsReportFolderNameWindowHandle = Me.Handle.ToInt32
 

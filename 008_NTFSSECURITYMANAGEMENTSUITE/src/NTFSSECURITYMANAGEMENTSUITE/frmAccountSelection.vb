@@ -43,7 +43,7 @@ Public Class frmAccountSelection
     Private WithEvents objStatusUpdater As New ProcessStatusUpdater(False)
     Private objUserInfoServer As Collection
     Private mstrServerName As String
-    Private enmObjectType As AppConstants.ObjectType
+    Private enmObjectType As NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum
     Private bIsAccountListLoaded As Boolean
     Private strDCSelectedMode As String
 #End Region

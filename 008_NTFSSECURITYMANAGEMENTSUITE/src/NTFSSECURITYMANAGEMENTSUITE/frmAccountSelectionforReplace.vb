@@ -54,7 +54,7 @@ Public Class frmAccountSelectionforReplace
     Private dateFormatIndex As Collection
     Private dateFormat As String
 
-    Private OperationType As NtfsSecurityReports.AppConstants.ObjectType
+    Private OperationType As NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum
     Private mblnIsCancelled As Boolean
     Private mstrOperationStatus As String
     Private WithEvents mobjProcessingDialog As NtfsSecurityReports.ProgressDialogController

@@ -45,7 +45,7 @@ Partial Public Class frmBRWizard
             ' are never opened for editing.
             If (ProfileComboBox.Items.Count > 0 AndAlso ProfileComboBox.SelectedIndex >= 0 AndAlso VB6.Support.GetItemData(ProfileComboBox, ProfileComboBox.SelectedIndex) <> -1) Then
                 profileName = VB6.Support.GetItemString(ProfileComboBox, ProfileComboBox.SelectedIndex)
-                Call NtfsSecurityReports.ReportHelpers.InvokeScanProfileDialog(ProfileComboBox, profileName, NtfsSecurityReports.AppConstants.DispositionMode.spDispositionEditExisting, returnValue, 1)
+                Call NtfsSecurityReports.ReportHelpers.InvokeScanProfileDialog(ProfileComboBox, profileName, NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileCreationDispositionEnum.spDispositionEditExisting, returnValue, 1)
             End If
         Catch ex As Exception
             ' The error is logged and not rethrown.
@@ -58,7 +58,7 @@ Partial Public Class frmBRWizard
         Try
             If (ProfileComboBox.Items.Count > 0 AndAlso ProfileComboBox.SelectedIndex >= 0) Then
                 profileName = VB6.Support.GetItemString(ProfileComboBox, ProfileComboBox.SelectedIndex)
-                Call NtfsSecurityReports.ReportHelpers.InvokeScanProfileDialog(ProfileComboBox, profileName, NtfsSecurityReports.AppConstants.DispositionMode.spDispositionCreateNew, returnValue, 1)
+                Call NtfsSecurityReports.ReportHelpers.InvokeScanProfileDialog(ProfileComboBox, profileName, NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileCreationDispositionEnum.spDispositionCreateNew, returnValue, 1)
             End If
         Catch ex As Exception
             Call mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmBRWizard", "Newprofile_Click_1")

@@ -77,7 +77,7 @@ Partial Public Class frmBRWizard
     ''' </summary>
     Private _selectedItems As Collection
     Private _previousReportKey As String
-    Private _reportProcessor As NtfsSecurityReports.AppConstants.ObjectType
+    Private _reportProcessor As NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum
     Private _isProcessing As Boolean
     Private _reportTitle As String
     Private _accountFilter As String

@@ -21,7 +21,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                     ' The warning applies only on Finish, for file reports, when identical
                     ' permissions are to be shown and the step-2 defaults were set. Answering Yes
                     ' clears _isLoaded, so it is asked once.
-                    If ObjectType = AppConstants.ObjectType.ObjectTypeFiles And _isLoaded And chkHideIdenticalPermissions.CheckState = CheckState.Unchecked Then
+                    If ObjectType = NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum.ObjectTypeFiles And _isLoaded And chkHideIdenticalPermissions.CheckState = CheckState.Unchecked Then
                         Dim x As Short
                         x = MsgBox("You have chosen to include files that have the same permissions as that of the parent folder for viewing. This may consume significantly high memory resources depending on the number of files processed." & vbCrLf & vbCrLf & "Do you wish to proceed?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, mVariables.GStr_MsgCap)
                         ' MsgBox returns 7 for No. No is also the default button, so Enter cancels
@@ -112,9 +112,9 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                             ObjectType = ReportHelpers.GetPermReportObjectTypeForID(_reportSelection.ReportKey)
                             chkHideIdenticalPermissions.CheckState = System.Windows.Forms.CheckState.Checked
                             _isLoaded = True
-                            If ObjectType = AppConstants.ObjectType.ObjectTypeFolders Then
+                            If ObjectType = NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum.ObjectTypeFolders Then
                                 chkHideIdenticalPermissions.Text = "&Do not display folders that have the same permissions as the parent folder"
-                            ElseIf ObjectType = AppConstants.ObjectType.ObjectTypeFiles Then
+                            ElseIf ObjectType = NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum.ObjectTypeFiles Then
                                 chkHideIdenticalPermissions.Text = "&Do not display files that have the same permissions as the parent folder"
                             End If
                             If _selectedShares Is Nothing Then

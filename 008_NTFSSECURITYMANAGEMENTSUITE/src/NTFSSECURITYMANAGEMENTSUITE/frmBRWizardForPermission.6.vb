@@ -270,7 +270,7 @@ Partial Public Class frmBRWizardForPermission
                     IProfile = VB6.GetItemString(SettingsComboBox, SettingsComboBox.SelectedIndex)
                     ' The dialog gets the selected profile name in create-new mode and may refill
                     ' the combo box.
-                    ReportHelpers.InvokeScanProfileDialog(SettingsComboBox, IProfile, AppConstants.DispositionMode.spDispositionCreateNew, strDefaultProfile, 1)
+                    ReportHelpers.InvokeScanProfileDialog(SettingsComboBox, IProfile, NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileCreationDispositionEnum.spDispositionCreateNew, strDefaultProfile, 1)
                 End If
             End If
         Catch ex As Exception
@@ -289,7 +289,7 @@ Partial Public Class frmBRWizardForPermission
                     ' Entries whose item data is -1 cannot be edited.
                     If VB6.GetItemData(SettingsComboBox, SettingsComboBox.SelectedIndex) <> -1 Then
                         IProfile = VB6.GetItemString(SettingsComboBox, SettingsComboBox.SelectedIndex)
-                        ReportHelpers.InvokeScanProfileDialog(SettingsComboBox, IProfile, AppConstants.DispositionMode.spDispositionEditExisting, strDefaultProfile, 1)
+                        ReportHelpers.InvokeScanProfileDialog(SettingsComboBox, IProfile, NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileCreationDispositionEnum.spDispositionEditExisting, strDefaultProfile, 1)
                     End If
                 End If
             End If

@@ -131,7 +131,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
         Private _selectedShares As Collection
         Private _currentServer As String
 
-        Private _objectType As NtfsSecurityReports.AppConstants.ObjectType
+        Private _objectType As NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum
 
 
         ''' <summary>

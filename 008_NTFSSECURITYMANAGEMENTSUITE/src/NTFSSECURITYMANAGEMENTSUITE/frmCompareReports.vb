@@ -353,7 +353,7 @@ Public Class frmCompareReports
         strReportName = CRSelectionInfo.ReportKey
 
         If String.Equals(strReportName, "Report257") Then
-            rptCollector.ConnectionMGRObject = AppConstants.gobjConnectionMGR
+            rptCollector.ConnectionMGRObject = NTFSSecurityManagementSuiteCommon.mVariables.gobjConnectionMGR
 
             If (txtStatus.Visible = True) Then
                 rptCollector.PermissionReportFolderTexbox = objProcessingDlg.GetReportNameIndicatorTextControl()
@@ -394,7 +394,7 @@ Public Class frmCompareReports
             txtCurrentlyProcessedFolderName.Visible = False
 
         ElseIf String.Equals(strReportName, "Report258") Then
-            rptCollector.ConnectionMGRObject = AppConstants.gobjConnectionMGR
+            rptCollector.ConnectionMGRObject = NTFSSecurityManagementSuiteCommon.mVariables.gobjConnectionMGR
 
             If (txtStatus.Visible = True) Then
                 rptCollector.PermissionReportFolderTexbox = objProcessingDlg.GetReportNameIndicatorTextControl()

@@ -373,8 +373,8 @@ Partial Public Class frmCompareShares
     Private Sub ReloadScanProfileComputers()
         Try
             Dim retval As Boolean
-            Dim objeventargs As AppConstants.DialogResultChoice
-            retval = ReportHelpers.InvokeScanProfileMgr(AppConstants.DialogStyle.CompareScan, objeventargs, Nothing, "IsMissing", "IsMissing")
+            Dim objeventargs As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogResultEnum
+            retval = ReportHelpers.InvokeScanProfileMgr(NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogStyleEnum.CompareScan, objeventargs, Nothing, "IsMissing", "IsMissing")
             ' Children under "SCANROOTSlash" are cleared before the refill so computers are not
             ' listed twice. If that key is missing, Item returns Nothing and the error is logged.
             Me.ReportTree.Nodes.Item("SCANROOTSlash").Nodes.Clear()

@@ -65,7 +65,7 @@ Partial Public Class frmCompareShares
     ''' input option and profile name. Errors are logged rather than raised, so the caller is not
     ''' told of a failure, and reports handled before the error keep their new rows.
     ''' </summary>
-    Private Sub ApplyScanProfileToSelectedReports(ByRef poTreeview As Object, ByRef iOption As AppConstants.HostInputSource, ByRef strScanProfileName As String, ByRef lResultant As AppConstants.ComputerListType)
+    Private Sub ApplyScanProfileToSelectedReports(ByRef poTreeview As Object, ByRef iOption As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum, ByRef strScanProfileName As String, ByRef lResultant As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum)
 
         On Error GoTo ERR_Handler
         Dim cRecordset = Nothing
@@ -209,7 +209,7 @@ ERR_Handler:
             If cboScanProfiles.SelectedIndex >= 0 Then
                 If (VB6.GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1) Then
                     strProfileName = VB6.GetItemString(cboScanProfiles, cboScanProfiles.SelectedIndex)
-                    ReportHelpers.InvokeScanProfileDialog(cboScanProfiles, strProfileName, AppConstants.DispositionMode.spDispositionEditExisting, strProfileFullName, 1)
+                    ReportHelpers.InvokeScanProfileDialog(cboScanProfiles, strProfileName, NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileCreationDispositionEnum.spDispositionEditExisting, strProfileFullName, 1)
                 End If
             End If
         End If
@@ -240,7 +240,7 @@ ERR_Handler:
             End If
         End If
 
-        ReportHelpers.InvokeScanProfileDialog(cboScanProfiles, strProfileName, AppConstants.DispositionMode.spDispositionCreateNew, strProfileFullName, 1)
+        ReportHelpers.InvokeScanProfileDialog(cboScanProfiles, strProfileName, NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileCreationDispositionEnum.spDispositionCreateNew, strProfileFullName, 1)
 
     End Sub
 #End Region

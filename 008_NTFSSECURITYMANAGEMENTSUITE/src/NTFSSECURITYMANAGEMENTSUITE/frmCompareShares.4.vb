@@ -11,7 +11,7 @@ Partial Public Class frmCompareShares
     ''' For each report tab in cTV, replaces that tab's tblSchedules rows with one row per host node
     ''' in sTV. Any exception is logged and swallowed, so the caller gets no failure signal.
     ''' </summary>
-    Private Sub AddHostsForDomainReportsInDB(ByRef cTV As Object, ByRef sTV As Object, ByRef AddOnNoHost As Boolean, ByRef inputOption As NtfsSecurityReports.AppConstants.HostInputSource, Optional ByVal reportType As String = "", Optional ByVal reportSubType As NtfsSecurityReports.AppConstants.ComputerListType = NtfsSecurityReports.AppConstants.ComputerListType.spTypeUnknown)
+    Private Sub AddHostsForDomainReportsInDB(ByRef cTV As Object, ByRef sTV As Object, ByRef AddOnNoHost As Boolean, ByRef inputOption As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum, Optional ByVal reportType As String = "", Optional ByVal reportSubType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown)
         Dim tempRecordSet As Object = Nothing
         Dim tempDb As Object = Nothing
 
@@ -146,7 +146,7 @@ Partial Public Class frmCompareShares
     ''' Same as the domain version, except that every tab is rewritten without a trust check, and
     ''' Src Name is the full node name rather than a part of it.
     ''' </summary>
-    Private Sub AddHostsForServerReportsInDB(ByRef cTV As Object, ByRef sTV As Object, ByRef AddOnNoHost As Boolean, ByRef inputOption As NtfsSecurityReports.AppConstants.HostInputSource, Optional ByVal reportType As String = "", Optional ByVal reportSubType As NtfsSecurityReports.AppConstants.ComputerListType = NtfsSecurityReports.AppConstants.ComputerListType.spTypeUnknown)
+    Private Sub AddHostsForServerReportsInDB(ByRef cTV As Object, ByRef sTV As Object, ByRef AddOnNoHost As Boolean, ByRef inputOption As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum, Optional ByVal reportType As String = "", Optional ByVal reportSubType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown)
         Dim tempRecordSet As Object = Nothing
         Dim tempDb As Object = Nothing
 
@@ -345,7 +345,7 @@ ExitFun:
             cmdEditProfile.Enabled = (index = 2)
 
             If index = 2 Then
-                _currentProfile = NtfsSecurityReports.AppConstants.HostInputSource.HostInputOptionFromScanProfile
+                _currentProfile = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile
             Else
                 ' Any index other than 2 is stored directly, so it must equal the HostInputSource
                 ' value for that option.

@@ -89,7 +89,7 @@ Partial Public Class frmCompareShares
                 End If
                 ' Runs once after the loop, so it receives only the last report name read. With an
                 ' empty report tree that name is String.Empty.
-                ReportHelpers.SaveReportHostInputOption(strReportName, vbNullString, True, AppConstants.HostInputSource.HostInputOptionFromNetwork, vbNullString, vbNullString)
+                ReportHelpers.SaveReportHostInputOption(strReportName, vbNullString, True, NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork, vbNullString, vbNullString)
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmEnterpriseWithShare", "AddHostsForPermissionsReportsInDB")
@@ -283,7 +283,7 @@ L1:
                 End If
                 ' This runs even when the recordset failed to open, after the delete has already
                 ' cleared the rows.
-                ReportHelpers.SavePermissionReportHostInputOption(strReportName, AppConstants.HostInputSource.HostInputOptionFromNetwork, vbNullString, vbNullString, 0, gobjReportInfo.IsSearchReport, gobjReportInfo.TempReportName)
+                ReportHelpers.SavePermissionReportHostInputOption(strReportName, NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork, vbNullString, vbNullString, 0, gobjReportInfo.IsSearchReport, gobjReportInfo.TempReportName)
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmEnterpriseWithShare", "AddServerForPermissreportindb_interactive")

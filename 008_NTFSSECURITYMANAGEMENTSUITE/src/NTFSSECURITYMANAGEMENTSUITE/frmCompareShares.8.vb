@@ -111,7 +111,7 @@ Partial Public Class frmCompareShares
     ''' SQL Server only. Runs once per top-level node of objTreeview; child nodes are never visited.
     ''' intIndex is a Short, so more than 32767 top-level nodes overflow.
     ''' </summary>
-    Private Sub ApplyScanProfileToSelectedReportsSql(ByRef objTreeview As Object, ByRef enmHostInputOption As AppConstants.HostInputSource, ByRef strSrcName As String, ByRef enmComputerListType As AppConstants.ComputerListType)
+    Private Sub ApplyScanProfileToSelectedReportsSql(ByRef objTreeview As Object, ByRef enmHostInputOption As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum, ByRef strSrcName As String, ByRef enmComputerListType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum)
 
         On Error GoTo ErrHandler
         Dim intIndex As Short

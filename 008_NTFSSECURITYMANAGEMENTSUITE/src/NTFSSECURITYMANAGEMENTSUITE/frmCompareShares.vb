@@ -55,9 +55,9 @@ Partial Public Class frmCompareShares
     Public gobjReportInfo As SearchInfo
     Dim _isClosing As Boolean
     Dim _fillUnchecked As Boolean
-    Dim _currentProfile As AppConstants.HostInputSource
+    Dim _currentProfile As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum
     Dim _profileName As String
-    Dim _scanSettings As AppConstants.ComputerListType
+    Dim _scanSettings As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum
     Public colSharedFoldersInfo As Collection
     ''' <summary>
     ''' Shared means this flag is held once for the whole application, so setting it from one

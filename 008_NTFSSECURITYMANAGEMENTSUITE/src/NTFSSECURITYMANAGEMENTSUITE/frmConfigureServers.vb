@@ -655,7 +655,7 @@ Public Class frmConfigureServers
     ''' in selectedTree. The tree must therefore hold the full list to keep, not just the new
     ''' servers. There is no Try here, so an error goes to the caller's handler.
     ''' </summary>
-    Private Sub SaveReportSchedules(ByRef reportSource As Object, ByRef selectedTree As Object, ByRef selected As Boolean, ByRef hostInputOption As AppConstants.HostInputSource, Optional ByVal domainName As String = "", Optional ByVal computerType As AppConstants.ComputerListType = AppConstants.ComputerListType.spTypeUnknown)
+    Private Sub SaveReportSchedules(ByRef reportSource As Object, ByRef selectedTree As Object, ByRef selected As Boolean, ByRef hostInputOption As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum, Optional ByVal domainName As String = "", Optional ByVal computerType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown)
         Dim connected As Boolean
         Dim index As Short
         Dim connection As Object = Nothing
@@ -734,7 +734,7 @@ Public Class frmConfigureServers
                 Me.LoadScheduledServers(reportServers, reportTab, False)
             Next
             CollectSelectedServers(selectedTree, reportServers)
-            Me.SaveReportSchedules(Nothing, reportServers, False, AppConstants.HostInputSource.HostInputOptionFromNetwork, "", AppConstants.ComputerListType.spTypeUnknown)
+            Me.SaveReportSchedules(Nothing, reportServers, False, NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork, "", NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown)
         Catch ex As Exception
 
         End Try
@@ -928,7 +928,7 @@ Public Class frmConfigureServers
                                 reportServers.Nodes.Add("D" & row.Tag & "\" & row.Cells(0).Value, row.Cells(0).Value)
                             End If
                         Next
-                        Me.SaveReportSchedules(Nothing, reportServers, False, AppConstants.HostInputSource.HostInputOptionFromNetwork, "", AppConstants.ComputerListType.spTypeUnknown)
+                        Me.SaveReportSchedules(Nothing, reportServers, False, NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork, "", NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown)
                     End If
                 Else
                     MsgBox("Add atleast one server", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
@@ -1117,7 +1117,7 @@ Public Class frmConfigureServers
     ''' </summary>
     Private Sub ScanProfilesComputer()
         Dim retStatus As Boolean
-        Dim ReportList As AppConstants.DialogResultChoice
+        Dim ReportList As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogResultEnum
         Try
             Dim ReportType As Integer = 2
             Dim cboDomainList As ComboBox = Nothing

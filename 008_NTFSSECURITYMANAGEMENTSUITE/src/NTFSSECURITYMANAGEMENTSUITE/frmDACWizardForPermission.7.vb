@@ -205,7 +205,7 @@ Partial Public Class frmDACWizardForPermission
                 If CmbSharePermission.SelectedIndex >= 0 Then
                     strProfileName = Support.GetItemString(CmbSharePermission, CmbSharePermission.SelectedIndex)
 
-                    ReportHelpers.InvokeScanProfileDialog(CmbSharePermission, strProfileName, AppConstants.DispositionMode.spDispositionCreateNew, NewProfileName, 1)
+                    ReportHelpers.InvokeScanProfileDialog(CmbSharePermission, strProfileName, NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileCreationDispositionEnum.spDispositionCreateNew, NewProfileName, 1)
                 End If
             End If
         Catch ex As Exception
@@ -221,7 +221,7 @@ Partial Public Class frmDACWizardForPermission
                 If CmbSharePermission.SelectedIndex >= 0 Then
                     If Support.GetItemData(CmbSharePermission, CmbSharePermission.SelectedIndex) <> -1 Then
                         strProfileName = Support.GetItemString(CmbSharePermission, CmbSharePermission.SelectedIndex)
-                        ReportHelpers.InvokeScanProfileDialog(CmbSharePermission, strProfileName, AppConstants.DispositionMode.spDispositionEditExisting, NewProfileName, 1)
+                        ReportHelpers.InvokeScanProfileDialog(CmbSharePermission, strProfileName, NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileCreationDispositionEnum.spDispositionEditExisting, NewProfileName, 1)
                     End If
                 End If
             End If

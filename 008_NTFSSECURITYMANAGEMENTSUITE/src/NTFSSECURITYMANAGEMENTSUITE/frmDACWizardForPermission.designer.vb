@@ -92,7 +92,7 @@ Partial Class frmDACWizardForPermission
     Private Const SelectServerHelpText As String = "Select one or more server(s) to enumerate the shared folders and a server to view all the user/group accounts available."
     Private _sharedFoldersCollection As Collection
     Private _currentProfileName As String
-    Private _wizardState As NtfsSecurityReports.AppConstants.ObjectType
+    Private _wizardState As NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum
     Private _isLoaded As Boolean
     Private _currentDomainName As String
     Private _selectedServerName As String

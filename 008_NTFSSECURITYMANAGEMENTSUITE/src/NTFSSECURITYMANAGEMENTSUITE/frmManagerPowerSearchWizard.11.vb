@@ -167,7 +167,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
                 ' This runs after the connection is closed, whenever the connection opened, even
                 ' if the recordset failed to open and no host row was written.
-                Call ReportHelpers.SavePermissionReportHostInputOption(objscanprofilename, AppConstants.HostInputSource.HostInputOptionFromNetwork, Nothing, vbNullString, 0, True, objScanProfileFullName)
+                Call ReportHelpers.SavePermissionReportHostInputOption(objscanprofilename, NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork, Nothing, vbNullString, 0, True, objScanProfileFullName)
 
 
             End If

@@ -192,7 +192,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
             objEnumrator = New Enumerator
             objEnumrator.GObj_DataHandler = StartupModule.Gobj_Manager_DataHandler
-            objEnumrator.ConnectionMGRObject = AppConstants.gobjConnectionMGR
+            objEnumrator.ConnectionMGRObject = NTFSSecurityManagementSuiteCommon.mVariables.gobjConnectionMGR
             ' The enumerator receives this form's window handle as a 32-bit integer.
             objEnumrator.PermissionsReportFolderNameWindowHandle = Me.Handle.ToInt32()
             If ADConnectionManager.BackEndDatabase = 0 Then

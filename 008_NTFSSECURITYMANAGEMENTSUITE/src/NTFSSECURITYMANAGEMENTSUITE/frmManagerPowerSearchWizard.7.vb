@@ -324,7 +324,7 @@ L1:
                                     Dim strDomainEnumMode As String = String.Empty
                                     Me.SelectedUserEnumMode.TryGetValue(lngLocation, strDomainEnumMode)
 
-                                    Dim strScanProfileType As AppConstants.ComputerListType
+                                    Dim strScanProfileType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum
                                     If Not ReportHelpers.GetScanProfileType(strDomainEnumMode, strScanProfileType) Then
                                         MsgBox("Unable to retrive profile type for " & ReportHelpers.Quotes(strDomainEnumMode) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, GStr_MsgCap)
                                         Exit Sub

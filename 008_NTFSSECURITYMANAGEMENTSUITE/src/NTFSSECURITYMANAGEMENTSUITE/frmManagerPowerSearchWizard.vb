@@ -109,7 +109,7 @@ Partial Public Class frmManagerPowerSearchWizard
     ''' </summary>
     Private _sharedFolderCollection As Collection
     Private _selectedServer As String
-    Private _scanOptions As NtfsSecurityReports.AppConstants.ObjectType
+    Private _scanOptions As NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum
     Private _includeInheritedFiles As Boolean
     Private _currentReportPath As String
     ''' <summary>

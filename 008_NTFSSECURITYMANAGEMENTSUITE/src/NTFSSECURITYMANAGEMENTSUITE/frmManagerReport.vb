@@ -341,7 +341,7 @@ Public Class frmManagerReport
             Dim strReportKey As String = String.Empty
             strReportKey = mBRSelectionInfoObject.ReportKey
             If Not mBRSelectionInfoObject.IsSearchReport And String.Equals(strReportKey, "Report214") Then
-                objReports.ConnectionMGRObject = AppConstants.gobjConnectionMGR
+                objReports.ConnectionMGRObject = NTFSSecurityManagementSuiteCommon.mVariables.gobjConnectionMGR
                 If txtStatus.Visible Then
                     objReports.PermissionReportFolderTexbox = objProcessingDlg.GetReportNameIndicatorTextControl
                     objReports.PermissionReportCancel = objProcessingDlg.GetHiddenItemrTextControl
@@ -351,7 +351,7 @@ Public Class frmManagerReport
                 End If
 
             ElseIf (Not mBRSelectionInfoObject.IsSearchReport And String.Equals(strReportKey, "Report215")) Or String.Equals(strReportKey, "Report225") Then
-                objReports.ConnectionMGRObject = AppConstants.gobjConnectionMGR
+                objReports.ConnectionMGRObject = NTFSSecurityManagementSuiteCommon.mVariables.gobjConnectionMGR
                 If txtStatus.Visible Then
                     objReports.PermissionReportFolderTexbox = objProcessingDlg.GetReportNameIndicatorTextControl
                     objReports.PermissionReportCancel = objProcessingDlg.GetHiddenItemrTextControl
@@ -361,7 +361,7 @@ Public Class frmManagerReport
                     objReports.PermissionReportFolderProcessingTexbox = objProcessingDlg.GetReportItemIndicatorTextControl
                 End If
             ElseIf mBRSelectionInfoObject.IsSearchReport And String.Equals(strReportKey, "Report255") Then
-                objReports.ConnectionMGRObject = AppConstants.gobjConnectionMGR
+                objReports.ConnectionMGRObject = NTFSSecurityManagementSuiteCommon.mVariables.gobjConnectionMGR
                 objReports.SelectedAceTypes = mBRSelectionInfoObject.SelectedAceTypes
                 objReports.BasicPermissions = mBRSelectionInfoObject.BasicPermissions
                 objReports.AdvancedPermissions = mBRSelectionInfoObject.AdvancedPermissions

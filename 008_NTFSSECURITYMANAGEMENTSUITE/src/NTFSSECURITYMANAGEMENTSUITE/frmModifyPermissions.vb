@@ -252,9 +252,9 @@ Partial Public Class frmModifyPermissions
 
     Private _isLoadingShares As Boolean
     Private _isLoadingAccounts As Boolean
-    Private _shareProfile2 As NtfsSecurityReports.AppConstants.HostInputSource
+    Private _shareProfile2 As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum
     Private _lastServerName As String
-    Private _sharePermissionProfile As NtfsSecurityReports.AppConstants.ComputerListType
+    Private _sharePermissionProfile As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum
 
     '''<summary>
     ''' Stores the path of the focused node

@@ -177,7 +177,7 @@ Partial Public Class frmPermissionsModifier
         'Grp Box Enterprise Management
         '---------------------------------------------------------------
         Dim lbln_result As Boolean
-        Dim lobjProfileRootNode As AppConstants.DialogResultChoice
+        Dim lobjProfileRootNode As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogResultEnum
         Try
 
             ' The value 2 is passed straight to InvokeScanProfileMgr, and its result is not used

@@ -277,9 +277,9 @@ Partial Public Class frmPermissionsModifier
     Private Const StateActive As Integer = 1
     Private Const StateNone As Integer = 0
 
-    Private _shareRecord As NtfsSecurityReports.AppConstants.HostInputSource
+    Private _shareRecord As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum
     Private _shareLabel As String
-    Private _profileRecord As NtfsSecurityReports.AppConstants.ComputerListType
+    Private _profileRecord As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum
 
 #End Region 'Declarations
 

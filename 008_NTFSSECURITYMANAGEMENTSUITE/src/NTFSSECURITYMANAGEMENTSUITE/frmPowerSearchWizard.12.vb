@@ -125,7 +125,7 @@ Partial Public Class frmPowerSearchWizard
                 End If
                 ' Runs only after the host row is saved and the connection is closed, and only
                 ' when the connection opened.
-                ReportHelpers.SavePermissionReportHostInputOption(strSum, AppConstants.HostInputSource.HostInputOptionFromNetwork, Nothing, Nothing, 0, True, strTaskName)
+                ReportHelpers.SavePermissionReportHostInputOption(strSum, NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork, Nothing, Nothing, 0, True, strTaskName)
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmPowerSearchWizard", "AddServersForPermissionsReportsInDBInteractive")

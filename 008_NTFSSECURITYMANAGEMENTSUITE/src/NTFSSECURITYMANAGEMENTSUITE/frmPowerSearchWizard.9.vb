@@ -15,7 +15,7 @@ Partial Class frmPowerSearchWizard
     ''' </summary>
     Public Sub SaveSearch(ByVal blnProceedDataCollection As Boolean, Optional ByRef strSearchReportName As String = Nothing)
         Dim intWizardType As Short
-        Dim enmProfileType As AppConstants.ComputerListType
+        Dim enmProfileType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum
         Dim strAllAccounts As String = String.Empty
         Dim strReportName As String = String.Empty
         Dim strSearchText As String = String.Empty

@@ -182,7 +182,7 @@ Partial Public Class frmPowerSearchWizard
     ''' </summary>
     Private _selectedShares As Collection
     Private _selectedServer As String
-    Private _scanOptions As NtfsSecurityReports.AppConstants.ObjectType
+    Private _scanOptions As NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum
     Private _isEnumerating As Boolean
     Private _currentShare As String
     Private _domainName As String

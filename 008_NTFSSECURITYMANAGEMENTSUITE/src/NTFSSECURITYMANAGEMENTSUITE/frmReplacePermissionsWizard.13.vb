@@ -224,7 +224,7 @@ Partial Public Class frmReplacePermissionsWizard
 
                 ' The host input source is recorded as network only when the connection opened.
                 ' This happens even if the recordset failed to open.
-                NtfsSecurityReports.ReportHelpers.SavePermissionReportHostInputOption(strTempReportName, NtfsSecurityReports.AppConstants.HostInputSource.HostInputOptionFromNetwork, Nothing, Nothing, 0, True, strTaskName)
+                NtfsSecurityReports.ReportHelpers.SavePermissionReportHostInputOption(strTempReportName, NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork, Nothing, Nothing, 0, True, strTaskName)
 
             End If
 

@@ -227,7 +227,7 @@ Partial Public Class frmReplacePermissionsWizard
             Collector = New Enumerator
 
             Collector.GObj_DataHandler = StartupModule.GObj_DataHandler
-            Collector.ConnectionMGRObject = AppConstants.gobjConnectionMGR
+            Collector.ConnectionMGRObject = NTFSSecurityManagementSuiteCommon.mVariables.gobjConnectionMGR
             ' IntPtr.ToInt32 throws OverflowException for a handle beyond the Int32 range; that is
             ' caught and logged below.
             Collector.PermissionsReportFolderNameWindowHandle = Me.Handle.ToInt32

@@ -70,7 +70,7 @@ Partial Public Class frmReplacePermissionsWizard
                                     Dim strProfileName As String = String.Empty
                                     SelectedUserEnumMode.TryGetValue(intSelectedEnumMode, strProfileName)
 
-                                    Dim sngProfileType As AppConstants.ComputerListType
+                                    Dim sngProfileType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum
                                     ' A failed lookup ends the whole save here, without logging.
                                     ' Rows written by earlier passes of this loop stay, and
                                     ' folders, permissions, options and the report are not saved.

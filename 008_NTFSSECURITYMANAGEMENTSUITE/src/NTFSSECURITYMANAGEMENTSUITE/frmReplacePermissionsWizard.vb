@@ -127,7 +127,7 @@ Partial Public Class frmReplacePermissionsWizard
     ''' <summary>
     ''' An enum field holds its zero value until assigned.
     ''' </summary>
-    Private _currentDomainInfo As NtfsSecurityReports.AppConstants.ObjectType
+    Private _currentDomainInfo As NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum
     Private _isServerLoaded As Boolean
     Private _importFilePath As String
     Private _folderName As String

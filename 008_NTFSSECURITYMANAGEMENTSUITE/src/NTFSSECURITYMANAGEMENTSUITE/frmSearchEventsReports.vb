@@ -578,9 +578,9 @@ ReportHelpers.Quotes(sDomainName) & " AND [Host Name]=" & ReportHelpers.Quotes(s
             ' context-menu items.
             If String.Compare(strAction, "Export", True) = 0 OrElse String.Compare(strAction, "mnuExport", True) = 0 Then
                 If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.BACKEND_DATABASE.MSACCESS Then
-                    ReportHelpers.ShowExportViewerEx(Me.SQlExportQuery, AppConstants.ReportViewAction.ShowExportDialog, Me.SearchTemplateNameBox.Text, StrTitle, Me.m_strReportPath, Me.grdReportData.ColumnCount, "")
+                    ReportHelpers.ShowExportViewerEx(Me.SQlExportQuery, NTFSSecurityManagementSuiteCommon.mVariables.ReportViewerShowTypeEnum.ShowExportDialog, Me.SearchTemplateNameBox.Text, StrTitle, Me.m_strReportPath, Me.grdReportData.ColumnCount, "")
                 Else
-                    ReportHelpers.ShowExportViewer(Me.SQlExportQuery, AppConstants.ReportViewAction.ShowExportDialog, Me.SearchTemplateNameBox.Text, StrTitle, Me.SQLDatabase, Me.mstrSQLServerName, Me.mstrSQLServerInstance, Me.mstrPort, Me.mAuthenticationMode, Me.grdReportData.ColumnCount, "")
+                    ReportHelpers.ShowExportViewer(Me.SQlExportQuery, NTFSSecurityManagementSuiteCommon.mVariables.ReportViewerShowTypeEnum.ShowExportDialog, Me.SearchTemplateNameBox.Text, StrTitle, Me.SQLDatabase, Me.mstrSQLServerName, Me.mstrSQLServerInstance, Me.mstrPort, Me.mAuthenticationMode, Me.grdReportData.ColumnCount, "")
                 End If
             ElseIf String.Compare(strAction, "email", True) = 0 OrElse String.Compare(strAction, "mnuEmail", True) = 0 Then
                 If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.BACKEND_DATABASE.MSACCESS Then

@@ -484,9 +484,9 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
         Private Sub LoadScanProfileTree()
             ' updates the computer node in 'Scan Profile' Tab
             Dim blnFolderExists As Boolean
-            Dim enmDialogResult As AppConstants.DialogResultChoice
+            Dim enmDialogResult As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogResultEnum
             Try
-                blnFolderExists = InvokeScanProfileMgr(AppConstants.DialogStyle.CountUserScanProfiles, enmDialogResult, Nothing, "IsMissing", "IsMissing")
+                blnFolderExists = InvokeScanProfileMgr(NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogStyleEnum.CountUserScanProfiles, enmDialogResult, Nothing, "IsMissing", "IsMissing")
 
                 'rescanning the computers for Scan Profile
                 FavoritesTree.Nodes.Item("SCANROOTSlash").Nodes.Clear()

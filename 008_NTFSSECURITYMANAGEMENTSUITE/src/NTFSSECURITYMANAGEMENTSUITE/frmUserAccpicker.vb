@@ -467,7 +467,7 @@ ExitModule:
             StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
             Dim Obj_LR As New NTFSAuditorManager.Enumerator
             Obj_LR.GObj_DataHandler = StartupModule.GObj_DataHandler
-            Obj_LR.ConnectionMGRObject = AppConstants.gobjConnectionMGR
+            Obj_LR.ConnectionMGRObject = NTFSSecurityManagementSuiteCommon.mVariables.gobjConnectionMGR
             Obj_LR.PermissionsReportFolderNameWindowHandle = Handle.ToInt32
             If ADConnectionManager.BackEndDatabase = ConnectionManager.AccessDB Then
                 StartupModule.GObj_DataHandler.CheckDb("Enumerator")

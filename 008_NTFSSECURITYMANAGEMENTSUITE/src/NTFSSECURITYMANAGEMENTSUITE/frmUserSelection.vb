@@ -470,9 +470,9 @@ Public Class frmUserSelection
 
     Private Sub ScanProfilesComputer()
         Try
-            Dim objScanProfileDialog As AppConstants.DialogResultChoice
+            Dim objScanProfileDialog As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogResultEnum
             Dim lastScanproflesCall As Boolean
-            lastScanproflesCall = InvokeScanProfileMgr(AppConstants.DialogStyle.ACTION_MODIFY, objScanProfileDialog, Nothing, "IsMissing", "IsMissing")
+            lastScanproflesCall = InvokeScanProfileMgr(NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogStyleEnum.ACTION_MODIFY, objScanProfileDialog, Nothing, "IsMissing", "IsMissing")
             ' Nodes(key) returns Nothing for a missing key, so without a "SCANROOTSlash" root this
             ' ends in the logged exception. The tree is rebuilt whatever was chosen in the
             ' manager.

@@ -12,13 +12,13 @@ Namespace NtfsSecurityReports
 		''' <summary>
 		''' Set this before the form loads; the value is only read in AboutForm_Load.
 		''' </summary>
-		Public WriteOnly Property DialogButtonStyle() As AppConstants.DialogButton
-			Set(ByVal Value As AppConstants.DialogButton)
+		Public WriteOnly Property DialogButtonStyle() As NTFSSecurityManagementSuiteCommon.mVariables.DialogButtonStyleEnum
+			Set(ByVal Value As NTFSSecurityManagementSuiteCommon.mVariables.DialogButtonStyleEnum)
 				DefaultButton = Value
 			End Set
 		End Property
 		
-		Private DefaultButton As AppConstants.DialogButton
+		Private DefaultButton As NTFSSecurityManagementSuiteCommon.mVariables.DialogButtonStyleEnum
 		
 		Private Sub OnCloseClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdClose.Click
 			Me.Close()
@@ -60,10 +60,10 @@ Namespace NtfsSecurityReports
 			
 			' Any other value leaves the designer caption "Close" and its font unchanged. Whatever
 			' the caption, the click handler only closes the form.
-			If DefaultButton = AppConstants.DialogButton.DialogButtonClose Then
+			If DefaultButton = NTFSSecurityManagementSuiteCommon.mVariables.DialogButtonStyleEnum.DialogButtonClose Then
 				cmdClose.Text = "&Close"
 				cmdClose.Font = New Font(System.Windows.Forms.Control.DefaultFont, FontStyle.Regular)
-			ElseIf DefaultButton = AppConstants.DialogButton.DialogButtonStart Then 
+			ElseIf DefaultButton = NTFSSecurityManagementSuiteCommon.mVariables.DialogButtonStyleEnum.DialogButtonStart Then 
 				cmdClose.Text = StartCaption
 				cmdClose.Font = New Font(System.Windows.Forms.Control.DefaultFont, FontStyle.Bold)
 			End If

@@ -14,7 +14,7 @@ Namespace NtfsSecurityReports
         ''' links the report to profileName and hostInput. Errors are logged and both ADODB objects
         ''' are still closed at L0.
         ''' </summary>
-        Private Sub ApplyScanProfileToSelectedReports(ByRef reportsTree As Object, ByRef hostInput As AppConstants.HostInputSource, ByRef profileName As String, ByRef computerList As AppConstants.ComputerListType)
+        Private Sub ApplyScanProfileToSelectedReports(ByRef reportsTree As Object, ByRef hostInput As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum, ByRef profileName As String, ByRef computerList As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum)
             On Error GoTo L1
 
             Dim i As Short
@@ -116,7 +116,7 @@ L1:
                     ' Only a real profile (item data not -1) is opened for editing.
                     If Support.GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1 Then
                         mSelectedProfile = Support.GetItemString(cboScanProfiles, cboScanProfiles.SelectedIndex)
-                        InvokeScanProfileDialog(cboScanProfiles, mSelectedProfile, AppConstants.DispositionMode.spDispositionEditExisting, mNewScanProfileName, 1)
+                        InvokeScanProfileDialog(cboScanProfiles, mSelectedProfile, NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileCreationDispositionEnum.spDispositionEditExisting, mNewScanProfileName, 1)
                     End If
                 End If
             End If
@@ -138,7 +138,7 @@ L1:
                 End If
             End If
             ' The dialog opens even when nothing real is selected; mSelectedProfile is then empty.
-            Call InvokeScanProfileDialog(cboScanProfiles, mSelectedProfile, AppConstants.DispositionMode.spDispositionCreateNew, mNewScanProfileName, 1)
+            Call InvokeScanProfileDialog(cboScanProfiles, mSelectedProfile, NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileCreationDispositionEnum.spDispositionCreateNew, mNewScanProfileName, 1)
         End Sub
 
         ''' <summary>

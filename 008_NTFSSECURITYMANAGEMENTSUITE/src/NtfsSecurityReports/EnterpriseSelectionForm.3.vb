@@ -10,11 +10,11 @@ Partial Friend Class EnterpriseSelectionForm
     'validate the selected trees on clicking OK
     Private Sub ConfirmSelections(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
         Dim strSelectedDomainList As String
-        Dim HostInputOptionFromScanProfile As AppConstants.ComputerListType
+        Dim HostInputOptionFromScanProfile As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum
         Dim strScanProfileName As String
         ' Checked before the evaluation limits so an empty selection gets the plain prompt rather
         ' than the domain-restriction message.
-        If _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromNetwork Then
+        If _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
             If AnyEnterpriseNodeChecked() = False Then
                 If gobjReportInfo.AllowDomainSelection = True Then
                     MsgBox("Select a domain/server", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
@@ -29,12 +29,12 @@ Partial Friend Class EnterpriseSelectionForm
         ' the dialog open with nothing saved.
         If mGlob.GB_FullVersion = False Then
             If gobjReportInfo.IsPermissionsReport = False Then
-                If _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromNetwork Then
+                If _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
                     If EnumerateAndValidateHostSelection(tvwEnterprise, False) = False Then
                         ShowAppEvalDomainRestrictionMessage()
                         Exit Sub
                     End If
-                ElseIf _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromScanProfile Then
+                ElseIf _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                     If cboScanProfiles.Items.Count > 0 Then
                         If cboScanProfiles.SelectedIndex > -1 Then
                             ' Entries whose ItemData is -1 are not profiles. They are skipped here
@@ -54,7 +54,7 @@ Partial Friend Class EnterpriseSelectionForm
                 End If
             Else
                 'in permission report
-                If _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromNetwork Then
+                If _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
                     ' When domain selection is not allowed, only the highlighted node is checked
                     ' against the limit, not the checked nodes. With no highlighted node the limit
                     ' check is skipped.
@@ -72,7 +72,7 @@ Partial Friend Class EnterpriseSelectionForm
                             Exit Sub
                         End If
                     End If
-                ElseIf _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromScanProfile Then
+                ElseIf _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                     If cboScanProfiles.Items.Count > 0 Then
                         If cboScanProfiles.SelectedIndex > -1 Then
                             If VB6.GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1 Then
@@ -107,7 +107,7 @@ Partial Friend Class EnterpriseSelectionForm
 
         ' Repeated after the limit checks so that nothing is copied or saved without at least one
         ' checked node.
-        If _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromNetwork Then
+        If _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
             If AnyEnterpriseNodeChecked() = False Then
                 If gobjReportInfo.AllowDomainSelection = True Then
                     MsgBox("Select a domain/server", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
@@ -123,7 +123,7 @@ Partial Friend Class EnterpriseSelectionForm
         ' Three paths follow: domain reports, other non-permission reports, and permission
         ' reports. Each path uses its own save routine.
         If gobjReportInfo.IsDomainReport = True Then
-            If _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromNetwork Then
+            If _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
                 ' ValidateTrustNodes only reaches its result when its second argument is True,
                 ' which holds on this path. A False result keeps the dialog open.
                 If ValidateTrustNodes(tvwApplyToReports, gobjReportInfo.IsDomainReport) = False Then
@@ -131,8 +131,8 @@ Partial Friend Class EnterpriseSelectionForm
                 End If
                 ' The source is the network, so there is no profile name and the list type is
                 ' unknown.
-                RebuildScheduleRows(tvwApplyToReports, tvwSelected, gobjReportInfo.IsStandardReport, _hostInputOption, "", AppConstants.ComputerListType.spTypeUnknown)
-            ElseIf _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromScanProfile Then
+                RebuildScheduleRows(tvwApplyToReports, tvwSelected, gobjReportInfo.IsStandardReport, _hostInputOption, "", NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown)
+            ElseIf _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                 If CanApplyProfileToNodes(tvwApplyToReports, gobjReportInfo.IsDomainReport) = False Then
                     Exit Sub
                 End If
@@ -159,9 +159,9 @@ Partial Friend Class EnterpriseSelectionForm
                 End If
             End If
         ElseIf gobjReportInfo.IsPermissionsReport = False Then
-            If _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromNetwork Then
-                RebuildScheduleRowsAlt(tvwApplyToReports, tvwSelected, gobjReportInfo.IsStandardReport, _hostInputOption, "", AppConstants.ComputerListType.spTypeUnknown)
-            ElseIf _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromScanProfile Then
+            If _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
+                RebuildScheduleRowsAlt(tvwApplyToReports, tvwSelected, gobjReportInfo.IsStandardReport, _hostInputOption, "", NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown)
+            ElseIf _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                 If cboScanProfiles.Items.Count > 0 Then
                     If cboScanProfiles.SelectedIndex > -1 Then
                         If VB6.GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1 Then
@@ -184,7 +184,7 @@ Partial Friend Class EnterpriseSelectionForm
             ' permission report's hosts by report name.
             If gobjReportInfo.OperationMode = False Then
 
-                If _hostInputOption <> AppConstants.HostInputSource.HostInputOptionFromScanProfile Then
+                If _hostInputOption <> NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                     SaveReportHostOptions(tvwApplyToReports, tvwSelected, gobjReportInfo.EnumObjectType)
                 Else
                     If cboScanProfiles.Items.Count > 0 Then
@@ -243,7 +243,7 @@ Partial Friend Class EnterpriseSelectionForm
                     End If
                 End If
             Else
-                If _hostInputOption <> AppConstants.HostInputSource.HostInputOptionFromScanProfile Then
+                If _hostInputOption <> NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                     ' Search reports keep their hosts under the temporary report name, and other
                     ' reports under the report name itself.
                     If gobjReportInfo.IsSearchReport = True Then

@@ -4,7 +4,7 @@ Namespace NtfsSecurityReports
 Partial Friend Class EnterpriseSelectionForm
     Inherits System.Windows.Forms.Form
 
-    Private Sub RebuildScheduleRows(ByRef reportsTree As Object, ByRef hostsTree As Object, ByRef isHostInput As Boolean, ByRef hostInputOption As AppConstants.HostInputSource, Optional ByVal profileName As String = "", Optional ByVal listType As AppConstants.ComputerListType = AppConstants.ComputerListType.spTypeUnknown)
+    Private Sub RebuildScheduleRows(ByRef reportsTree As Object, ByRef hostsTree As Object, ByRef isHostInput As Boolean, ByRef hostInputOption As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum, Optional ByVal profileName As String = "", Optional ByVal listType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown)
         Dim reportIndex As Short
         Dim hostIndex As Short
         Dim connection As Object = Nothing
@@ -97,7 +97,7 @@ Partial Friend Class EnterpriseSelectionForm
         End If
     End Sub
 
-    Private Sub RebuildScheduleRowsAlt(ByRef reportsTree As Object, ByRef hostsTree As Object, ByRef isHostInput As Boolean, ByRef hostInputOption As AppConstants.HostInputSource, Optional ByVal profileName As String = "", Optional ByVal listType As AppConstants.ComputerListType = AppConstants.ComputerListType.spTypeUnknown)
+    Private Sub RebuildScheduleRowsAlt(ByRef reportsTree As Object, ByRef hostsTree As Object, ByRef isHostInput As Boolean, ByRef hostInputOption As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum, Optional ByVal profileName As String = "", Optional ByVal listType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown)
         Dim reportIndex As Short
         Dim hostIndex As Short
         Dim connection As Object = Nothing
@@ -253,7 +253,7 @@ Partial Friend Class EnterpriseSelectionForm
             LoadSavedProfiles(cboScanProfiles)
             ' _hostInputOption was read in the Load handler, which runs before the first
             ' Activated.
-            If _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromNetwork Then
+            If _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
                 If gobjReportInfo.IsDomainReport Then
                     MainForm.msg.Text = "Loading selected domains..."
                     LoadScheduleNodes(tvwEnterprise, ReportName, gobjReportInfo.IsStandardReport)
@@ -271,7 +271,7 @@ Partial Friend Class EnterpriseSelectionForm
                     End If
                 End If
 
-            ElseIf _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromScanProfile Then
+            ElseIf _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                 LoadSelectedScanProfile(_currentProfileName, cboScanProfiles)
             End If
             MainForm.msg.Text = ""
@@ -342,7 +342,7 @@ errHandler:
             _hostInputOption = CInt(GetPermissionReportHostInputOption(ReportName, _currentProfileName, _hostInputSubtype))
         End If
         ' Any stored option other than network input selects the scan-profile option.
-        If _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromNetwork Then
+        If _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
             optScanOption0.Checked = True
         Else
             optScanOption1.Checked = True

@@ -94,7 +94,7 @@ Partial Friend Class EnterpriseSelectionForm
             Dim stSaveQuery As String = Nothing
             ' strReportName holds the last source node's name here, or stays empty when the source
             ' tree has no nodes. The connection is already closed before this call.
-            ReportHelpers.SaveReportHostInputOption(strReportName, stSaveQuery, True, AppConstants.HostInputSource.HostInputOptionFromNetwork, Nothing, 0)
+            ReportHelpers.SaveReportHostInputOption(strReportName, stSaveQuery, True, NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork, Nothing, 0)
         End If
     End Sub
 
@@ -313,7 +313,7 @@ L1:
 
             ' The search flag and task name are passed on so the input option is stored under the
             ' same key as the host rows.
-            ReportHelpers.SavePermissionReportHostInputOption(strReportName, AppConstants.HostInputSource.HostInputOptionFromNetwork, Nothing, 0, 0, gobjReportInfo.IsSearchReport, gobjReportInfo.TempReportName)
+            ReportHelpers.SavePermissionReportHostInputOption(strReportName, NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork, Nothing, 0, 0, gobjReportInfo.IsSearchReport, gobjReportInfo.TempReportName)
         End If
     End Sub
 End Class

@@ -169,7 +169,7 @@ Partial Friend Class EnterpriseSelectionForm
     ''' SQL Server store is used. Any error is logged and the remaining nodes are skipped, while
     ''' nodes already handled keep their new rows.
     ''' </summary>
-    Private Sub ApplyScanProfileToSchedules(ByRef objTagData As Object, ByRef enmHostInput As AppConstants.HostInputSource, ByRef strSTabName As String, ByRef enmListType As AppConstants.ComputerListType)
+    Private Sub ApplyScanProfileToSchedules(ByRef objTagData As Object, ByRef enmHostInput As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum, ByRef strSTabName As String, ByRef enmListType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum)
         'strSTabName = strDomainName Or strComputerName
         On Error GoTo ErrHandler
         ' This is a Short counter, so more than 32767 nodes overflows and goes to ErrHandler.

@@ -60,9 +60,9 @@ Partial Friend Class EnterpriseSelectionForm
     Public gobjReportInfo As SearchInfo
     Private _allowDomainSelection As Boolean
     Private _isSelectionLocked As Boolean
-    Private _hostInputOption As AppConstants.HostInputSource
+    Private _hostInputOption As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum
     Private _currentProfileName As String
-    Private _hostInputSubtype As AppConstants.ComputerListType
+    Private _hostInputSubtype As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum
 
     <System.Diagnostics.DebuggerNonUserCode()> _
     Public Sub New()

@@ -14,8 +14,8 @@ Partial Friend Class frmEnterpriseWithShares
     ''' </summary>
     Private Sub OkClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
         Try
-            Dim profileType As AppConstants.ComputerListType
-            If _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromNetwork Then
+            Dim profileType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum
+            If _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
                 ' IIf returns Object and evaluates both trees. The first tab checks tvwEnterprise
                 ' and any other tab checks ReportTreeView.
                 If HasCheckedNodeWithTag(IIf(MainTabs.SelectedIndex = 0, tvwEnterprise, ReportTreeView)) = False Then
@@ -35,8 +35,8 @@ Partial Friend Class frmEnterpriseWithShares
             If GB_FullVersion = False Then
 
                 If gobjReportInfo.IsPermissionsReport = False Then
-                    If Not _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromNetwork Then
-                        If _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromScanProfile Then
+                    If Not _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
+                        If _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                             If cboScanProfiles.Items.Count > 0 Then
                                 If cboScanProfiles.SelectedIndex > -1 Then
                                     ' Item data of -1 marks a combo entry that is not a usable
@@ -50,7 +50,7 @@ Partial Friend Class frmEnterpriseWithShares
                         End If
                     End If
                 Else
-                    If _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromNetwork Then
+                    If _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
                         If gobjReportInfo.AllowDomainSelection = False Then
                             If tvwEnterprise.SelectedNode IsNot Nothing Then
                                 ' The jump only leaves the nested checks. AddReportNode comes
@@ -58,7 +58,7 @@ Partial Friend Class frmEnterpriseWithShares
                                 GoTo AddReportNode
                             End If
                         End If
-                    ElseIf _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromScanProfile Then
+                    ElseIf _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                         If cboScanProfiles.Items.Count > 0 Then
                             If cboScanProfiles.SelectedIndex > -1 Then
                                 If GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1 Then
@@ -86,7 +86,7 @@ AddReportNode:
                 End If
             End If
 
-            If _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromNetwork Then
+            If _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
 
                 ' This repeats the check at the top of the method with a different message. Both
                 ' use the same tree choice by tab.
@@ -106,12 +106,12 @@ AddReportNode:
 
             If gobjReportInfo.IsDomainReport Then
 
-                If _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromNetwork Then
+                If _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
                     ' The trust check comes before the save, so a refused warning leaves the
                     ' schedule records untouched.
                     If CheckTrustWarning(tvwApplyToReports, gobjReportInfo.IsDomainReport) = False Then Exit Sub
-                    SaveScheduleRecords(tvwApplyToReports, tvwSelected, gobjReportInfo.IsStandardReport, _hostInputOption, "", AppConstants.ComputerListType.spTypeUnknown)
-                ElseIf _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromScanProfile Then
+                    SaveScheduleRecords(tvwApplyToReports, tvwSelected, gobjReportInfo.IsStandardReport, _hostInputOption, "", NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown)
+                ElseIf _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                     ' A profile whose targets fail validation aborts before any profile is
                     ' applied.
                     If ValidateScanProfileTargets(tvwApplyToReports, gobjReportInfo.IsDomainReport) = False Then Exit Sub
@@ -143,9 +143,9 @@ AddReportNode:
 
             Else
                 If gobjReportInfo.IsPermissionsReport = False Then
-                    If _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromNetwork Then
-                        SaveScheduleRecordsFromNodes(tvwApplyToReports, tvwSelected, gobjReportInfo.IsStandardReport, _hostInputOption, "", AppConstants.ComputerListType.spTypeUnknown)
-                    ElseIf _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromScanProfile Then
+                    If _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
+                        SaveScheduleRecordsFromNodes(tvwApplyToReports, tvwSelected, gobjReportInfo.IsStandardReport, _hostInputOption, "", NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown)
+                    ElseIf _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                         If cboScanProfiles.Items.Count > 0 Then
                             If cboScanProfiles.SelectedIndex > -1 Then
                                 If GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1 Then
@@ -170,7 +170,7 @@ AddReportNode:
                     ' If OperationMode is False, hosts are saved through the report tree.
                     ' Otherwise they are saved straight to the report by name.
                     If gobjReportInfo.OperationMode = False Then
-                        If _hostInputOption <> AppConstants.HostInputSource.HostInputOptionFromScanProfile Then
+                        If _hostInputOption <> NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                             SaveHostEnumSelection(tvwApplyToReports, tvwSelected, gobjReportInfo.EnumObjectType)
                         Else
                             If cboScanProfiles.Items.Count > 0 Then
@@ -235,7 +235,7 @@ AddReportNode:
                             End If
                         End If
                     Else
-                        If _hostInputOption <> AppConstants.HostInputSource.HostInputOptionFromScanProfile Then
+                        If _hostInputOption <> NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                             If gobjReportInfo.IsSearchReport Then
                                 ' Search reports keep their hosts under TempReportName. All other
                                 ' reports use ReportName.

@@ -21,7 +21,7 @@ Partial Friend Class frmEnterpriseWithShares
 #Region " Windows Form Designer generated code "
 
 #End Region
-    Private Sub SaveScheduleRecords(ByRef reportNodes As Object, ByRef serverNodes As Object, ByRef useHostInput As Boolean, ByRef hostSource As AppConstants.HostInputSource, Optional ByVal hostInputValue As String = "", Optional ByVal listType As AppConstants.ComputerListType = AppConstants.ComputerListType.spTypeUnknown)
+    Private Sub SaveScheduleRecords(ByRef reportNodes As Object, ByRef serverNodes As Object, ByRef useHostInput As Boolean, ByRef hostSource As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum, Optional ByVal hostInputValue As String = "", Optional ByVal listType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown)
         Dim bProcess As Boolean
         Dim bConnOpen As Boolean = False
         Dim i As Short, j As Short
@@ -123,7 +123,7 @@ Partial Friend Class frmEnterpriseWithShares
     ''' This works like SaveScheduleRecords, but without the trust check. It writes each server
     ''' node's Name unchanged as the source name.
     ''' </summary>
-    Private Sub SaveScheduleRecordsFromNodes(ByRef reportNodes As Object, ByRef serverNodes As Object, ByRef useHostInput As Boolean, ByRef hostSource As AppConstants.HostInputSource, Optional ByVal hostInputValue As String = "", Optional ByVal listType As AppConstants.ComputerListType = AppConstants.ComputerListType.spTypeUnknown)
+    Private Sub SaveScheduleRecordsFromNodes(ByRef reportNodes As Object, ByRef serverNodes As Object, ByRef useHostInput As Boolean, ByRef hostSource As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum, Optional ByVal hostInputValue As String = "", Optional ByVal listType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown)
         Dim bConnOpen As Boolean = False
         Dim i As Short, j As Short
         Dim retRS As Object = Nothing

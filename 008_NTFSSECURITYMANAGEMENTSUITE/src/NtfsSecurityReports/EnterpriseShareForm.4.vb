@@ -49,7 +49,7 @@ Partial Friend Class frmEnterpriseWithShares
             End If
 
             Call ReportHelpers.LoadSavedProfiles(cboScanProfiles)
-            If _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromNetwork Then
+            If _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
 
                 If gobjReportInfo.IsDomainReport Then
 
@@ -69,7 +69,7 @@ Partial Friend Class frmEnterpriseWithShares
 
                 End If
             Else
-                If _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromScanProfile Then
+                If _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                     ReportHelpers.LoadSelectedScanProfile(_currentProfileName, cboScanProfiles)
                 End If
             End If
@@ -142,7 +142,7 @@ ErrorHandler:
         End If
 
         ' Any source other than the network selects the scan-profile option.
-        If _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromNetwork Then
+        If _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
             optScanOption0.Checked = True
         Else
             optScanOption1.Checked = True
@@ -205,7 +205,7 @@ ErrorHandler:
             cmdEditProfile.Enabled = (intInputMethodIndex = 2)
 
             If intInputMethodIndex = 2 Then
-                _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromScanProfile
+                _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile
             Else
                 _hostInputOption = intInputMethodIndex
             End If

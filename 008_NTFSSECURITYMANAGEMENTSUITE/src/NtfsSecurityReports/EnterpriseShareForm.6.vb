@@ -351,8 +351,8 @@ Partial Friend Class frmEnterpriseWithShares
             Dim sHostListFileName As String = Nothing
             Dim bEnumType As Boolean = True
             Dim sSummaryTitle As String = Nothing
-            Dim HostInputOption As AppConstants.HostInputSource = AppConstants.HostInputSource.HostInputOptionFromNetwork
-            Dim eReportFilterByOption As AppConstants.ComputerListType = Nothing
+            Dim HostInputOption As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork
+            Dim eReportFilterByOption As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum = Nothing
 
             ' sFolderName still holds the name of the last report node from the loop, and is empty
             ' when reportTree has no nodes, so only that one report's input option is saved.

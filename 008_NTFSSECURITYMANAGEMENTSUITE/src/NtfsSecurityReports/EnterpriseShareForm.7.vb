@@ -206,7 +206,7 @@ l1:
                 End If
                 ' Runs only after a connection opened. It records the network as the report's host
                 ' source, even when the tree held no nodes and no host rows were written.
-                SavePermissionReportHostInputOption(strReportName, AppConstants.HostInputSource.HostInputOptionFromNetwork, vbNullString, vbNullString, 0, gobjReportInfo.IsSearchReport, gobjReportInfo.TempReportName)
+                SavePermissionReportHostInputOption(strReportName, NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork, vbNullString, vbNullString, 0, gobjReportInfo.IsSearchReport, gobjReportInfo.TempReportName)
             End If
         Catch ex As Exception
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmEnterpriseWithShare", "AddServerForPermissreportindb_interactive")
@@ -293,7 +293,7 @@ l1:
     ''' TempScheduleInfo store. For each report node in the tree it sets the host input option and
     ''' writes one tblSchedules row that carries the profile name.
     ''' </summary>
-    Private Sub ApplyScanProfileToSelectedReports2(ByRef trvTree As Object, ByRef enmHostInputOption As AppConstants.HostInputSource, ByRef strProfileName As String, ByRef enmComputerListType As AppConstants.ComputerListType)
+    Private Sub ApplyScanProfileToSelectedReports2(ByRef trvTree As Object, ByRef enmHostInputOption As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum, ByRef strProfileName As String, ByRef enmComputerListType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum)
         ' Any error is logged and then resumes at L0, so the recordset and connection are still
         ' closed.
         On Error GoTo L1

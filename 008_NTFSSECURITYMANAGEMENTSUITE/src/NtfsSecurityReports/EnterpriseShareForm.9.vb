@@ -502,11 +502,11 @@ Partial Friend Class frmEnterpriseWithShares
 
     Private Sub LoadScanProfileComputers()
         Dim result As Boolean
-        Dim proScanProfileProperties As AppConstants.DialogResultChoice
+        Dim proScanProfileProperties As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogResultEnum
         Try
 
             Dim intScanProfileMode As Integer = 2
-            result = ReportHelpers.InvokeScanProfileMgr(CType(intScanProfileMode, AppConstants.DialogStyle), proScanProfileProperties, Nothing, "IsMissing", "IsMissing")
+            result = ReportHelpers.InvokeScanProfileMgr(CType(intScanProfileMode, NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogStyleEnum), proScanProfileProperties, Nothing, "IsMissing", "IsMissing")
             ' Nodes under "SCANROOTSlash" are cleared whatever the profile manager returns. If
             ' that root is missing, this throws and the Catch logs it.
             ReportTreeView.Nodes("SCANROOTSlash").Nodes.Clear()

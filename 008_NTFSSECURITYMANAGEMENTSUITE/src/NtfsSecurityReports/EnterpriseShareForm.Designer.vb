@@ -57,9 +57,9 @@ Partial Friend Class frmEnterpriseWithShares
     Public gobjReportInfo As NTFSSecurityManagementSuiteCommon.SearchInfo
     Private _allowsDomainSelection As Boolean
     Private _enumerateNodes As Boolean
-    Private _hostInputOption As AppConstants.HostInputSource
+    Private _hostInputOption As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum
     Private _currentProfileName As String
-    Private _hostInputDetail As AppConstants.ComputerListType
+    Private _hostInputDetail As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum
     Public colSharedFoldersInfo As Collection
     Private _isFormInitialized As Boolean = False
     Private _searchInfo As New NTFSSecurityManagementSuiteCommon.SearchInfo()

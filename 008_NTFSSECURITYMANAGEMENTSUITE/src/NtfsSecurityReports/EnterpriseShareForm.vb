@@ -27,7 +27,7 @@ Partial Friend Class frmEnterpriseWithShares
     ''' holding the chosen host input option. Any runtime error is logged, and control jumps to L0
     ''' so both ADO objects are still closed.
     ''' </summary>
-    Private Sub ApplyScanProfileToSelectedReports(ByRef reportsTree As Object, ByRef hostInputOption As AppConstants.HostInputSource, ByRef sourceName As String, ByRef listType As AppConstants.ComputerListType)
+    Private Sub ApplyScanProfileToSelectedReports(ByRef reportsTree As Object, ByRef hostInputOption As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum, ByRef sourceName As String, ByRef listType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum)
         On Error GoTo L1
         Dim nodeIndex As Short
 
@@ -125,7 +125,7 @@ L1:
         ' Same guard as UpdateScanOptionButtons. The edit dialog only opens for a real profile.
         If cboScanProfiles.Items.Count > 0 AndAlso cboScanProfiles.SelectedIndex >= 0 AndAlso VB6.GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1 Then
             profileName = VB6.GetItemString(cboScanProfiles, cboScanProfiles.SelectedIndex)
-            ReportHelpers.InvokeScanProfileDialog(cboScanProfiles, profileName, AppConstants.DispositionMode.spDispositionEditExisting, returnedName, 1)
+            ReportHelpers.InvokeScanProfileDialog(cboScanProfiles, profileName, NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileCreationDispositionEnum.spDispositionEditExisting, returnedName, 1)
         End If
         ' Focus is only moved to a button the user can actually reach.
         If cmdEditProfile.Enabled And cmdEditProfile.Visible Then
@@ -141,7 +141,7 @@ L1:
             profileName = VB6.GetItemString(cboScanProfiles, cboScanProfiles.SelectedIndex)
         End If
         ' Unlike editing, this opens even with no usable selection. profileName then stays empty.
-        ReportHelpers.InvokeScanProfileDialog(cboScanProfiles, profileName, AppConstants.DispositionMode.spDispositionCreateNew, returnedName, 1)
+        ReportHelpers.InvokeScanProfileDialog(cboScanProfiles, profileName, NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileCreationDispositionEnum.spDispositionCreateNew, returnedName, 1)
     End Sub
 
     Private Sub LayoutScanOptionsLegacy(ByVal showSelection As Boolean, ByVal showScanOptions As Boolean)

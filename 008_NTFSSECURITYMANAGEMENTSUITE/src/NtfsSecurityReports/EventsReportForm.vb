@@ -937,9 +937,9 @@ Friend Class EventsReportForm
         If Not String.IsNullOrEmpty(strExportQuery) Then
             If String.Compare(strAction, "Export", True) = 0 OrElse String.Compare(strAction, "mnuExport", True) = 0 Then
                 If ADConnectionManager.BackEndDatabase = ADConnectionManager.Database.JET Then
-                    ShowExportViewerEx(mvarSQLExportQuery, AppConstants.ReportViewAction.ShowExportDialog, _strReportsName, strReportsInfo, CurrentDatabase, Me.grdReportData.ColumnCount, "")
+                    ShowExportViewerEx(mvarSQLExportQuery, NTFSSecurityManagementSuiteCommon.mVariables.ReportViewerShowTypeEnum.ShowExportDialog, _strReportsName, strReportsInfo, CurrentDatabase, Me.grdReportData.ColumnCount, "")
                 Else
-                    ShowExportViewer(mvarSQLExportQuery, AppConstants.ReportViewAction.ShowExportDialog, _strReportsName, strReportsInfo, SQLDatabase, m_strSQLServerName, m_strUserName, m_strPassword, m_objAuthenticationMode, Me.grdReportData.ColumnCount, "")
+                    ShowExportViewer(mvarSQLExportQuery, NTFSSecurityManagementSuiteCommon.mVariables.ReportViewerShowTypeEnum.ShowExportDialog, _strReportsName, strReportsInfo, SQLDatabase, m_strSQLServerName, m_strUserName, m_strPassword, m_objAuthenticationMode, Me.grdReportData.ColumnCount, "")
                 End If
 
             ElseIf String.Compare(strAction, "email", True) = 0 OrElse String.Compare(strAction, "mnuEmail", True) = 0 Then

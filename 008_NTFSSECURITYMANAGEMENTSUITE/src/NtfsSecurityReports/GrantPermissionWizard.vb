@@ -219,7 +219,7 @@ Partial Friend Class GrantPermissionWizard
     ''' </summary>
     Private _selectedItems As Collection
     Private _serverName As String
-    Private _profileData As AppConstants.ObjectType
+    Private _profileData As NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum
     Private _isModified As Boolean
     Private _sharePath As String
 

@@ -55,7 +55,7 @@ ErrHandler:
         ' Deletes every .ark file in the folder that CurrentPath returns, not just those from this
         ' session.
         Kill(CurrentPath(TempFolder, False) & "\*.ark")
-        AppConstants.gobjConnectionMGR = Nothing
+        NTFSSecurityManagementSuiteCommon.mVariables.gobjConnectionMGR = Nothing
         My.Forms.frmSplash.Close()
     End Sub
 
@@ -63,7 +63,7 @@ ErrHandler:
 
         Dim blnProductEvalExpired As Boolean
         Dim blnProductLicenced As Boolean
-        Dim enmResponse As AppConstants.DialogButton
+        Dim enmResponse As NTFSSecurityManagementSuiteCommon.mVariables.DialogButtonStyleEnum
 
         ' Licences are evaluated again after the dialog and any path reinitialisation, so the loop
         ' below works from current values.
@@ -172,7 +172,7 @@ ErrHandler:
 
     End Sub
     Public Sub MnuReportRefresh_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs)
-        ReportHelpers.RefreshData(116, AppConstants.SourceControlMode.SourceControlNothing)
+        ReportHelpers.RefreshData(116, NTFSSecurityManagementSuiteCommon.mVariables.SourceControlEnum.SourceControlNothing)
     End Sub
 
     Private Sub RunToolCommand(ByVal ImageKey As String)

@@ -8,7 +8,7 @@ Partial Friend Class MainForm
 	
 	
 	Private Sub OpenScanProfiles()
-		Dim objNTFSProfile_Renamed As AppConstants.DialogResultChoice
+		Dim objNTFSProfile_Renamed As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogResultEnum
 		Try
 			Dim intProfileType As Integer
 			Dim cboProfiles As System.Windows.Forms.ComboBox = Nothing
@@ -179,7 +179,7 @@ Partial Friend Class MainForm
 	' Output      : Boolean Type
 	' Referrals   : CheckEval
 	' Purpose     : To check evalution status
-	Private Function EvaluateModuleLicenses(ByRef bAsk As AppConstants.DialogButton, ByRef bContinue As Boolean, ByRef bQuiet As Boolean) As Boolean
+	Private Function EvaluateModuleLicenses(ByRef bAsk As NTFSSecurityManagementSuiteCommon.mVariables.DialogButtonStyleEnum, ByRef bContinue As Boolean, ByRef bQuiet As Boolean) As Boolean
 		
 		Dim nCount As Short
 		
@@ -228,9 +228,9 @@ NextModule:
 		
 		' decide the ask flag.
 		If bQuickScan Then
-			bAsk = AppConstants.DialogButton.DialogButtonClose
+			bAsk = NTFSSecurityManagementSuiteCommon.mVariables.DialogButtonStyleEnum.DialogButtonClose
 		Else
-			bAsk = AppConstants.DialogButton.DialogButtonStart
+			bAsk = NTFSSecurityManagementSuiteCommon.mVariables.DialogButtonStyleEnum.DialogButtonStart
 		End If
 		
 		bQuiet = bQuickScan

@@ -294,7 +294,7 @@ Partial Class MainForm
 
         Dim blnShowAbtBox As Boolean
         Dim blnSetFocus As Boolean
-        Dim ButtonPressed As AppConstants.DialogButton
+        Dim ButtonPressed As NTFSSecurityManagementSuiteCommon.mVariables.DialogButtonStyleEnum
 
 
         If Not ActiveMdiChild Is Nothing Then

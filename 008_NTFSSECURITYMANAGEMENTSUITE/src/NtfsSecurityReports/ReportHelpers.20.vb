@@ -3,21 +3,21 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 Namespace NtfsSecurityReports
 Partial Module ReportHelpers
 
-    Public Function GetPermReportObjectTypeForID(strReportID) As AppConstants.ObjectType
-        Dim intObjectType As AppConstants.ObjectType
-        intObjectType = AppConstants.ObjectType.ObjectTypeUnknown
+    Public Function GetPermReportObjectTypeForID(strReportID) As NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum
+        Dim intObjectType As NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum
+        intObjectType = NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum.ObjectTypeUnknown
         If ISEmpty(Trim(strReportID)) = False Then
             ' Compares the untrimmed argument, so an ID with padding spaces falls through to
             ' Unknown.
             Select Case strReportID
                 Case "Report212", "Report223", "Report215", "Report225"
-                    intObjectType = AppConstants.ObjectType.ObjectTypeFiles
+                    intObjectType = NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum.ObjectTypeFiles
                 ' REPORT_ID is read at call time, so whatever ID it holds then maps to folders.
                 ' The file IDs are tested first, so if REPORT_ID matches one of them, Files wins.
                 Case "Report211", "Report222", "Report213", "Report214", "Report224", REPORT_ID
-                    intObjectType = AppConstants.ObjectType.ObjectTypeFolders
+                    intObjectType = NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum.ObjectTypeFolders
                 Case Else
-                    intObjectType = AppConstants.ObjectType.ObjectTypeUnknown
+                    intObjectType = NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum.ObjectTypeUnknown
             End Select
         End If
         GetPermReportObjectTypeForID = intObjectType
@@ -288,11 +288,11 @@ L1:
         Resume L0
     End Sub
 
-    Public Function ShowProfileManagerDialog(ByVal dialogButtons As AppConstants.DialogStyle, ByRef varProfileInfo As Object, Optional ByVal spFlags As Integer = 1) As AppConstants.DialogResultChoice
+    Public Function ShowProfileManagerDialog(ByVal dialogButtons As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogStyleEnum, ByRef varProfileInfo As Object, Optional ByVal spFlags As Integer = 1) As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogResultEnum
 
         On Error GoTo L1
         ' Cancel is returned when Initialize fails or an error is logged.
-        Dim intResult As AppConstants.DialogResultChoice = AppConstants.DialogResultChoice.spDialogResultCancel
+        Dim intResult As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogResultEnum = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogResultEnum.spDialogResultCancel
         Dim objDS As NTFSSuiteDomainScanner.ScanProfile
         objDS = New NTFSSuiteDomainScanner.ScanProfile
         With (objDS)

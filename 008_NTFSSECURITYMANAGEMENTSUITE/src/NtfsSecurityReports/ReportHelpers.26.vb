@@ -107,14 +107,14 @@ L0:
     End Function
 
     Public Function GetComparisonReportHostInputOption(ByVal strReportName As String, _
-ByRef strProfileName As String, ByRef ProfileType As AppConstants.ComputerListType) As Object
+ByRef strProfileName As String, ByRef ProfileType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum) As Object
 
         On Error GoTo L1
         Dim blnSuccess As Boolean = False, objConn As Object = Nothing, objRs As Object = Nothing
         blnSuccess = False
 
         strProfileName = Nothing
-        ProfileType = AppConstants.ComputerListType.spTypeUnknown
+        ProfileType = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown
         Dim strDBFullPath As String = Nothing
         Dim strSQLTableResName As String = String.Empty
         If ADConnectionManager.BackEndDatabase = 0 Then
@@ -179,14 +179,14 @@ L1:
     End Function
 
     Public Function GetPermissionReportHostInputOption(ByVal strReportName As String, _
-ByRef strProfileName As String, ByRef ProfileType As AppConstants.ComputerListType) As Short
+ByRef strProfileName As String, ByRef ProfileType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum) As Short
 
         On Error GoTo L1
         Dim blnSuccess As Boolean = False, objConn As Object = Nothing, objRs As Object = Nothing
         blnSuccess = False
 
         strProfileName = Nothing
-        ProfileType = AppConstants.ComputerListType.spTypeUnknown
+        ProfileType = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown
         Dim strDBFullPath As String = Nothing
         Dim strSQLTableResName As String = String.Empty
         If ADConnectionManager.BackEndDatabase = 0 Then

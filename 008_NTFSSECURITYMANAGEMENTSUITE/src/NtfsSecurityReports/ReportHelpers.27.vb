@@ -13,7 +13,7 @@ Imports NTFSSecurityManagementSuiteCommon
 Namespace NtfsSecurityReports
 Partial Module ReportHelpers
 
-    Public Sub SetPermissionReportHostInputOption(ByVal strReportName As String, ByVal HostInputOption As AppConstants.HostInputSource, ByVal strProfileName As String, ByVal ProfileType As AppConstants.ComputerListType, ByVal strSearchReportName As String)
+    Public Sub SetPermissionReportHostInputOption(ByVal strReportName As String, ByVal HostInputOption As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum, ByVal strProfileName As String, ByVal ProfileType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum, ByVal strSearchReportName As String)
         Dim cn As Object
         Dim rs As Object
 
@@ -116,7 +116,7 @@ L1:
         Resume L0
 
     End Sub
-    Public Sub SavePermissionReportHostInputOption(ByRef strReportName As String, ByRef ReportHostInputOption As AppConstants.HostInputSource, ByRef strProfileName As String, ByRef ScanProfileType As AppConstants.ComputerListType, ByVal Stepno As Integer, Optional ByVal IsSearchReport As Boolean = False, Optional ByVal strSearchReportName As String = Nothing)
+    Public Sub SavePermissionReportHostInputOption(ByRef strReportName As String, ByRef ReportHostInputOption As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum, ByRef strProfileName As String, ByRef ScanProfileType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum, ByVal Stepno As Integer, Optional ByVal IsSearchReport As Boolean = False, Optional ByVal strSearchReportName As String = Nothing)
         Dim strSql As String
         Dim strDBname As String
         Dim strTableName As String
@@ -155,7 +155,7 @@ L1:
         End If
         ' A row is written only for the scan-profile option. For any other option the old row is
         ' removed and nothing replaces it.
-        If ReportHostInputOption = AppConstants.HostInputSource.HostInputOptionFromScanProfile Then
+        If ReportHostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
             SetPermissionReportHostInputOption(strReportName, ReportHostInputOption, strProfileName, ScanProfileType, strSearchReportName)
         End If
     End Sub

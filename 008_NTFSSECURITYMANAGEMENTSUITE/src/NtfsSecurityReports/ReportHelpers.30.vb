@@ -441,7 +441,7 @@ Partial Module ReportHelpers
     ''' Returns the host input option of the first row for step 2 of the report (and of the task, if
     ''' given), or 0 when no row matches or an error occurs.
     ''' </summary>
-    Public Function GetReportHostInputOption_UserScanProfile(ByVal strReportName As String, ByVal strTaskName As String, ByVal blnFromSchedule As Boolean, ByRef strProfileName As String, ByRef ProfileType As AppConstants.ComputerListType) As Short
+    Public Function GetReportHostInputOption_UserScanProfile(ByVal strReportName As String, ByVal strTaskName As String, ByVal blnFromSchedule As Boolean, ByRef strProfileName As String, ByRef ProfileType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum) As Short
 
         On Error GoTo L1
 
@@ -458,7 +458,7 @@ Partial Module ReportHelpers
         ' The outputs are reset first, so callers see Nothing and spTypeUnknown when no row is
         ' found.
         strProfileName = Nothing
-        ProfileType = AppConstants.ComputerListType.spTypeUnknown
+        ProfileType = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown
         ' Scheduled runs read the TempScheduleInfo database and interactive runs read the Schedule
         ' database.
         If blnFromSchedule Then

@@ -43,7 +43,7 @@ Partial Module ReportHelpers
         On Error GoTo L1
         Dim intCount As Integer
         Dim ComputerListArray As Object
-        Dim ScanProfileType As AppConstants.ComputerListType
+        Dim ScanProfileType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum
         Dim DBCn As Object = Nothing
         Dim DBRs As Object = Nothing
         Dim blnReturnVal As Boolean

@@ -258,7 +258,7 @@ Partial Module ReportHelpers
                 ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & "InfotblDomainScanProfileList]", ADConnectionManager.GetSQLDBName(), "")
             End If
             ' Callers that refresh the view themselves pass True to skip this refresh.
-            If blnCustomRefresh = False Then RefreshData(116, AppConstants.SourceControlMode.SourceControlTreeView)
+            If blnCustomRefresh = False Then RefreshData(116, NTFSSecurityManagementSuiteCommon.mVariables.SourceControlEnum.SourceControlTreeView)
         Catch ex As Exception
             Call mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "ClearDomainProfile")
         End Try

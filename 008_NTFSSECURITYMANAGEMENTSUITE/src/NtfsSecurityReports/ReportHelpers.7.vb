@@ -133,9 +133,9 @@ Partial Module ReportHelpers
             If gid.GStr_Tab = "Resources-Folders" Or gid.GStr_Tab = "Resources-Files" Then
                 Dim countOf As ResourceSelectionDialog = New ResourceSelectionDialog
                 If gid.GStr_Tab = "Resources-Folders" Then
-                    countOf.objectType = AppConstants.ObjectType.ObjectTypeFolders
+                    countOf.objectType = NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum.ObjectTypeFolders
                 ElseIf gid.GStr_Tab = "Resources-Files" Then
-                    countOf.objectType = AppConstants.ObjectType.ObjectTypeFiles
+                    countOf.objectType = NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum.ObjectTypeFiles
                 End If
                 countOf.DomainName = gid.GstrCustomDomainName
                 ' Screen updates of the report form are frozen while the modal dialog is open, and
@@ -220,13 +220,13 @@ Partial Module ReportHelpers
                     GetReportCollectionDate(gid.GStr_Tab, ReportGenerated, ReportStatus)
                 End If
             ElseIf (gid.GStr_Resource = "Domains" And (gid.GStr_Tab = "Domains-Summary" Or gid.GStr_Tab = "Domains-Shares" Or gid.GStr_Tab = "Domains-Applications")) Then
-                ARKObject.ConnectionMGRObject = AppConstants.gobjConnectionMGR
+                ARKObject.ConnectionMGRObject = NTFSSecurityManagementSuiteCommon.mVariables.gobjConnectionMGR
                 ConMGR = GObj_DataHandler.GStr_Domain
                 ' Credentials come from the stored connection for the domain. When none is found
                 ' they are set to Nothing.
-                If AppConstants.gobjConnectionMGR.GetConnectionObject(ConMGR, ConnInfo) Then
-                    ARKObject.ConnectAsUserName = ConnInfo.GetInfo(AppConstants.ConnectionProperty.ConMGRPropertyUserName)
-                    ARKObject.ConnectAsUserPassword = ConnInfo.GetInfo(AppConstants.ConnectionProperty.ConMGRPropertyPassword)
+                If NTFSSecurityManagementSuiteCommon.mVariables.gobjConnectionMGR.GetConnectionObject(ConMGR, ConnInfo) Then
+                    ARKObject.ConnectAsUserName = ConnInfo.GetInfo(NTFSSecurityManagementSuiteCommon.mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                    ARKObject.ConnectAsUserPassword = ConnInfo.GetInfo(NTFSSecurityManagementSuiteCommon.mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                     ' The connection object is released once the name and password have been read.
                     ConnInfo = Nothing
                 Else

@@ -245,7 +245,7 @@ Partial Module ReportHelpers
     ''' Exports a SQL-backed report through ReportServices. It returns True only when the export
     ''' steps ran, and errors are logged, not thrown.
     ''' </summary>
-    Public Function ShowExportViewer(ByVal strQuery As String, ByVal iReportViewerShowType As AppConstants.ReportViewAction, ByVal strReportName As String,
+    Public Function ShowExportViewer(ByVal strQuery As String, ByVal iReportViewerShowType As NTFSSecurityManagementSuiteCommon.mVariables.ReportViewerShowTypeEnum, ByVal strReportName As String,
                                      ByVal strReportSource As String, ByVal strSQLDBName As String, ByVal strServerName As String, ByVal strUserName As String,
                                      ByVal strPassword As String, ByVal AuthType As AuthenticationMode2, ByVal ColumnCount As Integer, Optional ByVal strReportDescription As String = "") As Boolean
         Dim IsEvaluation As Boolean
@@ -293,7 +293,7 @@ Partial Module ReportHelpers
                 _LicenseType = NTFSSecurityManagementSuiteCommon.mGlob.gstrChangeAuditorLicenseType
             End If
             ' Any other view action does nothing, and the function returns False.
-            If iReportViewerShowType = AppConstants.ReportViewAction.ShowExportDialog Then
+            If iReportViewerShowType = NTFSSecurityManagementSuiteCommon.mVariables.ReportViewerShowTypeEnum.ShowExportDialog Then
                 If strTotalUnits = "Unlimited" Then
                     lRowCount = -1
 
@@ -332,7 +332,7 @@ Partial Module ReportHelpers
     ''' This is the MDB counterpart of ShowExportViewer, with the same header, limit and return
     ''' rules.
     ''' </summary>
-    Public Function ShowExportViewerEx(ByVal strQuery As String, ByVal iReportViewerShowType As AppConstants.ReportViewAction, ByVal strReportName As String,
+    Public Function ShowExportViewerEx(ByVal strQuery As String, ByVal iReportViewerShowType As NTFSSecurityManagementSuiteCommon.mVariables.ReportViewerShowTypeEnum, ByVal strReportName As String,
                                   ByVal strReportSource As String, ByVal strMDBName As String, ByVal ColumnCount As Integer, Optional ByVal strReportDescription As String = "") As Boolean
         Dim IsEvaluation As Boolean
         Dim lRowCount As Long
@@ -374,7 +374,7 @@ Partial Module ReportHelpers
                 strTotalUnits = mVariables.gstrChangeAuditorModuleTotalUnits
                 _LicenseType = NTFSSecurityManagementSuiteCommon.mGlob.gstrChangeAuditorLicenseType
             End If
-            If iReportViewerShowType = AppConstants.ReportViewAction.ShowExportDialog Then
+            If iReportViewerShowType = NTFSSecurityManagementSuiteCommon.mVariables.ReportViewerShowTypeEnum.ShowExportDialog Then
                 If strTotalUnits = "Unlimited" Then
                     lRowCount = -1
 

@@ -15,7 +15,7 @@ Partial Module ReportHelpers
     ''** This Funtion is used to refresh what is displayed currently.
     ''**
     ''*******************************************************************************
-    Public Sub RefreshData(ByRef KeyCode As Integer, Optional ByRef refreshWhat As AppConstants.SourceControlMode = AppConstants.SourceControlMode.SourceControlNothing)
+    Public Sub RefreshData(ByRef KeyCode As Integer, Optional ByRef refreshWhat As NTFSSecurityManagementSuiteCommon.mVariables.SourceControlEnum = NTFSSecurityManagementSuiteCommon.mVariables.SourceControlEnum.SourceControlNothing)
         Dim bIsDomainLevel As Boolean
         Dim StrSubSel As String
         Dim dtReportDate As String = ""
@@ -40,7 +40,7 @@ Partial Module ReportHelpers
         End If
 
         ' The tree is rebuilt when asked for explicitly, or when the tree itself has focus on F5.
-        If refreshWhat = AppConstants.SourceControlMode.SourceControlTreeView Or strActiveControlName = "tvwEnterprise" Then
+        If refreshWhat = NTFSSecurityManagementSuiteCommon.mVariables.SourceControlEnum.SourceControlTreeView Or strActiveControlName = "tvwEnterprise" Then
 
             ' At domain level the scan profile is ignored, so the tree is always filled with every
             ' domain.

@@ -27,7 +27,7 @@ Friend Class frmReportHosts
     Public gCurrentAction As SearchInfo.PowerExportActionEnum
     Private mblnIsOnlyDomainReport As Boolean
     Private mblnProcessing As Boolean
-    Private mAccessRightType As AppConstants.ObjectType
+    Private mAccessRightType As NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum
     Private intDiffHeight As Integer
 	Private Const C_WIDTH_OFF As Short = 1750
     Private colIx As Short
@@ -51,7 +51,7 @@ Friend Class frmReportHosts
 
         Dim intRetCode As Short
         Dim ComeFromID As String = ""
-        Dim SearchScanProfileName As AppConstants.ComputerListType
+        Dim SearchScanProfileName As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum
         If vblnIsForSchdule Then
             ' A schedule has no task name, so Nothing is passed in its place.
             intRetCode = GetReportHostInputOption(vGStr_ReportID, Nothing, vblnIsForSchdule, ComeFromID, SearchScanProfileName)
@@ -76,7 +76,7 @@ Friend Class frmReportHosts
     ''' Column 0 holds ComeFromID, which a click in colIx passes to PreviewScanProfile. Errors are
     ''' written to the log, and the grid keeps whatever was added before the error.
     ''' </summary>
-    Private Sub LoadAppliedScanProfileForReport(ByRef vGStr_ReportID As String, ByRef ComeFromID As String, ByRef SearchScanProfileName As AppConstants.ComputerListType)
+    Private Sub LoadAppliedScanProfileForReport(ByRef vGStr_ReportID As String, ByRef ComeFromID As String, ByRef SearchScanProfileName As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum)
 
         On Error GoTo LoadErrHandler
         AddReportColumns(True, "Applied Scan Profile" & vbTab & "Servers/Domains", C_BaseColIndex)
@@ -464,10 +464,10 @@ LoadErrHandler:
             ' designer text.
             mAccessRightType = GetPermReportObjectTypeForID(gstrReportID)
 
-            If mAccessRightType = AppConstants.ObjectType.ObjectTypeFolders Then
+            If mAccessRightType = NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum.ObjectTypeFolders Then
                 Me.lblHideIdenticalPerm.Text = "&Do not display folders that have the same permissions as the parent folder"
 
-            ElseIf mAccessRightType = AppConstants.ObjectType.ObjectTypeFiles Then
+            ElseIf mAccessRightType = NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum.ObjectTypeFiles Then
                 Me.lblHideIdenticalPerm.Text = "&Do not display files that have the same permissions as the parent folder"
 
             End If

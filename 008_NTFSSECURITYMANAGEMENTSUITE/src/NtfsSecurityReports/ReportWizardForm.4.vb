@@ -228,9 +228,9 @@ Partial Friend Class ReportWizardForm
                     LoadReportOptions()
                     LoadFilterOptions()
                     ReportNodeSelection = ReportHelpers.GetPermReportObjectTypeForID(Me.tvwReports.SelectedNode.Name)
-                    If ReportNodeSelection = AppConstants.ObjectType.ObjectTypeFolders Then
+                    If ReportNodeSelection = NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum.ObjectTypeFolders Then
                         Me.lblHideIdenticalPerm.Text = "&Do not display folders that have the same permissions as the parent folder"
-                    ElseIf ReportNodeSelection = AppConstants.ObjectType.ObjectTypeFiles Then
+                    ElseIf ReportNodeSelection = NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum.ObjectTypeFiles Then
                         Me.lblHideIdenticalPerm.Text = "&Do not display files that have the same permissions as the parent folder"
                     End If
                 End If

@@ -378,7 +378,7 @@ Namespace NtfsSecurityReports
         ''' </summary>
         Private ServerFolderMap As System.Collections.Generic.Dictionary(Of String, System.Collections.Generic.List(Of String))
         Private ActiveTreeView As System.Windows.Forms.TreeView
-        Private ReportNodeSelection As AppConstants.ObjectType
+        Private ReportNodeSelection As NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum
         Private SelectedProfileName As String
         ''' <summary>
         ''' The WithEvents rule above applies here too: assigning a new controller rebinds this

@@ -64,7 +64,7 @@ Namespace NtfsSecurityReports
                     End If
                     ' The host input option is recorded whenever the connection opened, even if
                     ' the recordset did not open and no host row was written.
-                    ReportHelpers.SavePermissionReportHostInputOption(reportName, AppConstants.HostInputSource.HostInputOptionFromNetwork, vbNullString, vbNullString, 0, True, taskName)
+                    ReportHelpers.SavePermissionReportHostInputOption(reportName, NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork, vbNullString, vbNullString, 0, True, taskName)
                 End If
             Catch ex As Exception
                 Call NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "AddServersForPermissionsReportsInDBInteractive")

@@ -218,7 +218,7 @@ Namespace NtfsSecurityReports
         ''' </summary>
         Private _accountCollection As Collection
         Private _currentServerName As String
-        Private _scanState As AppConstants.ObjectType
+        Private _scanState As NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum
         Private _isReportRunning As Boolean
         Private _reportName As String
         Private _folderPath As String

@@ -35,7 +35,7 @@ Friend Class SearchSettingsForm
     '===============================================================================
     ' Declare varibles here
     '===============================================================================
-    Private mvarControlCol As AppConstants.ObjectType
+    Private mvarControlCol As NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum
     Private mlngRowSelected As Integer
 
 
@@ -66,7 +66,7 @@ Friend Class SearchSettingsForm
     End Sub
     Private Sub GetHostListFromDB(ByRef pstrServerName As String, ByRef pstrProviderName As String, ByRef pblnGetHostList As Boolean, ByRef pstrDatabase As String, ByRef pblnQueryJustCount As Boolean)
         Dim lngReturnCode As Short
-        Dim objHosts As AppConstants.ComputerListType
+        Dim objHosts As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum
         Dim strReportHosts As String = ""
 
         ' When a host list is requested, the provider name is passed as Nothing.
@@ -89,7 +89,7 @@ Friend Class SearchSettingsForm
     ''' preview prompt in the last column, which becomes the clickable column. Errors are logged
     ''' under the name "LoadAppliedScanProfileForReport".
     ''' </summary>
-    Private Sub LoadScanProfileList(ByRef pstrDatabase As String, ByRef pstrReportHosts As String, ByRef pobjHosts As AppConstants.ComputerListType)
+    Private Sub LoadScanProfileList(ByRef pstrDatabase As String, ByRef pstrReportHosts As String, ByRef pobjHosts As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum)
 
         On Error GoTo ErrHandler
 

@@ -403,7 +403,7 @@ EH:
             MkDir(mGlob.CurrentPath("Settings", True))
         End If
 
-        AppConstants.gobjConnectionMGR = New ConnectionManager()
+        NTFSSecurityManagementSuiteCommon.mVariables.gobjConnectionMGR = New ConnectionManager()
         ReportHelpers.CreateScanProfileFromFavorites()
 
         GObj_DataHandler = New NTFSAuditorManager.DataHandler()
