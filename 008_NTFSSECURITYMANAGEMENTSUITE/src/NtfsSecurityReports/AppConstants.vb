@@ -5,7 +5,7 @@ Namespace NtfsSecurityReports
 ''' The program's own constants. The rest of what the code calls AppConstants lives in the common
 ''' library's mVariables.
 ''' </summary>
-Friend Module AppConstants
+Public Module AppConstants
 
     Public Enum EntryAction
         Unknown
