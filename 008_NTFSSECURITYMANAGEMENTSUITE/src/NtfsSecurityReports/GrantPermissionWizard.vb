@@ -13,7 +13,6 @@ Partial Friend Class GrantPermissionWizard
     ''' these fields moves those handlers to the new control, and assigning Nothing detaches them.
     ''' </summary>
     Friend WithEvents _bannerImage As System.Windows.Forms.PictureBox
-    Friend WithEvents _descriptionLabel As System.Windows.Forms.Label
     Friend WithEvents _closeButton As System.Windows.Forms.Button
     Friend WithEvents _okButton As System.Windows.Forms.Button
     Friend WithEvents _cancelButton As System.Windows.Forms.Button
@@ -25,11 +24,7 @@ Partial Friend Class GrantPermissionWizard
     Friend WithEvents _folderListView As System.Windows.Forms.ListView
     Friend WithEvents _folderPathLabel As System.Windows.Forms.Label
     Friend WithEvents _bannerLabel As System.Windows.Forms.Label
-    Friend WithEvents _addServerButton As System.Windows.Forms.Button
-    Friend WithEvents _folderToolTip As System.Windows.Forms.ToolTip
-    Friend WithEvents _accountToolTip As System.Windows.Forms.ToolTip
     Friend WithEvents _mainLayout As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents _accountsPanel As System.Windows.Forms.Panel
     Friend WithEvents _savedUserProfilesBox As System.Windows.Forms.ComboBox
     Friend WithEvents _userAccountInfoButton As System.Windows.Forms.Button
     Friend WithEvents _adUserAccountsButton As System.Windows.Forms.Button
@@ -39,9 +34,6 @@ Partial Friend Class GrantPermissionWizard
     Friend WithEvents _selectionLabel As System.Windows.Forms.Label
     Friend WithEvents _loadLocalAccountsButton As System.Windows.Forms.Button
     Friend WithEvents _removeAccountsButton As System.Windows.Forms.Button
-    Friend WithEvents _browseButton As System.Windows.Forms.Button
-    Friend WithEvents _removeButton As System.Windows.Forms.Button
-    Friend WithEvents _resetButton As System.Windows.Forms.Button
     Friend WithEvents _navigateButton As System.Windows.Forms.Button
     Friend WithEvents _accountsLabel As System.Windows.Forms.Label
     Friend WithEvents _rulesLabel As System.Windows.Forms.Label
@@ -60,7 +52,6 @@ Partial Friend Class GrantPermissionWizard
     Friend WithEvents _denyInheritanceRadio As System.Windows.Forms.RadioButton
     Friend WithEvents _allowInheritanceRadio As System.Windows.Forms.RadioButton
     Friend WithEvents _applyRuleRadio As System.Windows.Forms.RadioButton
-    Friend WithEvents _inheritanceGroupBox As System.Windows.Forms.GroupBox
     Friend WithEvents _denyRadio As System.Windows.Forms.RadioButton
     Friend WithEvents _allowRadio As System.Windows.Forms.RadioButton
     Friend WithEvents _replaceAllAccountButton As System.Windows.Forms.Button

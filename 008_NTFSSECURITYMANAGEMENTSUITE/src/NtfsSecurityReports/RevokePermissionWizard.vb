@@ -14,7 +14,6 @@ Namespace NtfsSecurityReports
         Private _components As System.ComponentModel.IContainer
 
         Friend WithEvents _pictureBox1 As System.Windows.Forms.PictureBox
-        Friend WithEvents _descriptionLabel As System.Windows.Forms.Label
         Friend WithEvents _closeButton As System.Windows.Forms.Button
         Friend WithEvents _okButton As System.Windows.Forms.Button
         Friend WithEvents _cancelButton As System.Windows.Forms.Button
@@ -24,9 +23,7 @@ Namespace NtfsSecurityReports
         Friend WithEvents _folderPathTextBox As System.Windows.Forms.TextBox
         Friend WithEvents _addFolderButton As System.Windows.Forms.Button
         Friend WithEvents _foldersListView As System.Windows.Forms.ListView
-        Friend WithEvents _label1 As System.Windows.Forms.Label
         Friend WithEvents _bannerLabel As System.Windows.Forms.Label
-        Friend WithEvents _addServerButton As System.Windows.Forms.Button
         Friend WithEvents _toolTip1 As System.Windows.Forms.ToolTip
         Friend WithEvents _toolTip2 As System.Windows.Forms.ToolTip
         Friend WithEvents _tableLayoutPanel1 As System.Windows.Forms.TableLayoutPanel
@@ -37,14 +34,8 @@ Namespace NtfsSecurityReports
         Friend WithEvents _adUserAccountsButton As System.Windows.Forms.Button
         Friend WithEvents _specifyAccountNameTextBox As System.Windows.Forms.TextBox
         Friend WithEvents _selectedAccountsListView As System.Windows.Forms.ListView
-        Friend WithEvents _listView3 As System.Windows.Forms.ListView
-        Friend WithEvents _label4 As System.Windows.Forms.Label
         Friend WithEvents _loadLocalAccountsButton As System.Windows.Forms.Button
         Friend WithEvents _removeAccountsButton As System.Windows.Forms.Button
-        Friend WithEvents _browseButton As System.Windows.Forms.Button
-        Friend WithEvents _removeButton As System.Windows.Forms.Button
-        Friend WithEvents _resetButton As System.Windows.Forms.Button
-        Friend WithEvents _helpButton As System.Windows.Forms.Button
         Friend WithEvents _label5 As System.Windows.Forms.Label
         Friend WithEvents _label7 As System.Windows.Forms.Label
         Friend WithEvents _specifyAccountNameLabel As System.Windows.Forms.Label
@@ -69,7 +60,6 @@ Namespace NtfsSecurityReports
         Friend WithEvents _removeAllAccountsRadioButton As System.Windows.Forms.RadioButton
         Friend WithEvents _accountSelectionGroupBox As System.Windows.Forms.GroupBox
         Friend WithEvents _shareProfileInfoButton As System.Windows.Forms.Button
-        Friend WithEvents _label2 As System.Windows.Forms.Label
         Friend WithEvents _savedShareProfilesComboBox As System.Windows.Forms.ComboBox
         Friend WithEvents _importInfoButton As System.Windows.Forms.Button
         Friend WithEvents _addFolderInfoButton As System.Windows.Forms.Button
@@ -90,7 +80,6 @@ Namespace NtfsSecurityReports
         Friend WithEvents _scheduleLaterGroupBox As System.Windows.Forms.GroupBox
         Friend WithEvents _scheduleInfo3GroupBox As System.Windows.Forms.GroupBox
         Friend WithEvents _onceDatePicker As System.Windows.Forms.DateTimePicker
-        Friend WithEvents _label15 As System.Windows.Forms.Label
         Friend WithEvents _scheduleInfo0GroupBox As System.Windows.Forms.GroupBox
         Friend WithEvents _dayNumericUpDown As System.Windows.Forms.NumericUpDown
         Friend WithEvents _everyLabel As System.Windows.Forms.Label
@@ -104,12 +93,8 @@ Namespace NtfsSecurityReports
         Friend WithEvents _day5CheckBox As System.Windows.Forms.CheckBox
         Friend WithEvents _day6CheckBox As System.Windows.Forms.CheckBox
         Friend WithEvents _day0CheckBox As System.Windows.Forms.CheckBox
-        Friend WithEvents _label20 As System.Windows.Forms.Label
-        Friend WithEvents _label21 As System.Windows.Forms.Label
         Friend WithEvents _scheduleInfo4GroupBox As System.Windows.Forms.GroupBox
         Friend WithEvents _minuteNumericUpDown As System.Windows.Forms.NumericUpDown
-        Friend WithEvents _label16 As System.Windows.Forms.Label
-        Friend WithEvents _label19 As System.Windows.Forms.Label
         Friend WithEvents _scheduleInfo2GroupBox As System.Windows.Forms.GroupBox
         Friend WithEvents _monthDayNumericUpDown As System.Windows.Forms.NumericUpDown
         Friend WithEvents _monthsButton As System.Windows.Forms.Button
@@ -117,31 +102,22 @@ Namespace NtfsSecurityReports
         Friend WithEvents _theOptionRadioButton As System.Windows.Forms.RadioButton
         Friend WithEvents _weekComboBox As System.Windows.Forms.ComboBox
         Friend WithEvents _dayComboBox As System.Windows.Forms.ComboBox
-        Friend WithEvents _label17 As System.Windows.Forms.Label
-        Friend WithEvents _label18 As System.Windows.Forms.Label
         Friend WithEvents _frame10GroupBox As System.Windows.Forms.GroupBox
         Friend WithEvents _taskNameTextBox As System.Windows.Forms.TextBox
-        Friend WithEvents _label14 As System.Windows.Forms.Label
         Friend WithEvents _startTimePicker As System.Windows.Forms.DateTimePicker
         Friend WithEvents _advancedButton As System.Windows.Forms.Button
         Friend WithEvents _setPasswordButton As System.Windows.Forms.Button
         Friend WithEvents _runAsTextBox As System.Windows.Forms.TextBox
         Friend WithEvents _scheduleTaskComboBox As System.Windows.Forms.ComboBox
         Friend WithEvents _startTimeLabel As System.Windows.Forms.Label
-        Friend WithEvents _label12 As System.Windows.Forms.Label
         Friend WithEvents _scheduledTaskLabel As System.Windows.Forms.Label
         Friend WithEvents _scheduleLaterRadioButton As System.Windows.Forms.RadioButton
         Friend WithEvents _revokeNowRadioButton As System.Windows.Forms.RadioButton
         Friend WithEvents _selectedLabel As System.Windows.Forms.Label
-        Friend WithEvents _summaryPanel As System.Windows.Forms.Panel
         Friend WithEvents _summaryTextBox As System.Windows.Forms.RichTextBox
         Friend WithEvents _scheduleTextBox As System.Windows.Forms.TextBox
         Friend WithEvents _captionLabel As System.Windows.Forms.Label
-        Friend WithEvents _label22 As System.Windows.Forms.Label
-        Friend WithEvents _label23 As System.Windows.Forms.Label
         Friend WithEvents _reportTypeLabel As System.Windows.Forms.Label
-        Friend WithEvents _label24 As System.Windows.Forms.Label
-        Friend WithEvents _label25 As System.Windows.Forms.Label
         Friend WithEvents _taskNameLabel As System.Windows.Forms.Label
         Friend WithEvents _runAsLabel As System.Windows.Forms.Label
         Friend WithEvents _saveTemplateButton As System.Windows.Forms.Button
