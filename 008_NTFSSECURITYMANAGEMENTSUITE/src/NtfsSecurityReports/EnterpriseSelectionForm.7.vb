@@ -437,7 +437,7 @@ ErrHandler:
         End If
     End Sub
 
-    Private Sub RefreshDomainsWithBinding(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles leb.Click
+    Private Sub RefreshDomainsWithBinding(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddDomainsButton.Click
         Dim strEnumObjType As String = ""
         Dim blnCancelled As Boolean = False
         '*****************************************************************************************************************************

@@ -260,7 +260,7 @@ Partial Friend Class EnterpriseSelectionForm
     ''' <summary>
     ''' Shows Tooltips for Computer or Profile Process
     ''' </summary>
-    Private Sub ShowComputerProfileTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles quQLp.Click
+    Private Sub ShowComputerProfileTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles InfoButton.Click
         ReportHelpers.ShowTipForComputerProfile(InfoToolTip, cboScanProfiles, cboScanProfiles)
     End Sub
 

@@ -262,7 +262,7 @@ Partial Friend Class frmEnterpriseWithShares
         End Try
     End Sub
 
-    Private Sub OnRefreshClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles RefreshButton.Click
+    Private Sub OnRefreshClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles CloseButton.Click
         Try
             tvwEnterprise.Nodes.Clear()
             ' Refresh always loads every domain and uses the "computers" image key, unlike the

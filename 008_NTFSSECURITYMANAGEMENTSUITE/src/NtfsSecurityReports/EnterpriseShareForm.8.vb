@@ -153,7 +153,7 @@ Partial Friend Class frmEnterpriseWithShares
         End If
     End Sub
 
-    Private Sub OnSeparatedDomainRefresh(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles lec.Click
+    Private Sub OnSeparatedDomainRefresh(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles AddDomainsToolButton.Click
         Dim strMachineNameInfo As String = ""
         Dim blnCredOK As Boolean = False
         ' Binding options are read before the tree is refilled with separated domains.

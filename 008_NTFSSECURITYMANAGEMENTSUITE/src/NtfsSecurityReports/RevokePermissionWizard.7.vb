@@ -402,7 +402,7 @@ Partial Friend Class RevokePermissionWizard
 
 #End Region
 
-    Private Sub LoadDomainAccountsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdLoadDomainAccounts.Click
+    Private Sub LoadDomainAccountsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RemoveAccountButton.Click
         Try
 
         Catch ex As Exception
@@ -410,7 +410,7 @@ Partial Friend Class RevokePermissionWizard
         End Try
     End Sub
 
-    Private Sub LoadLocalAccountsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdLoadLocalAccounts.Click
+    Private Sub LoadLocalAccountsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChooseFolderButton.Click
         Try
 
         Catch ex As Exception

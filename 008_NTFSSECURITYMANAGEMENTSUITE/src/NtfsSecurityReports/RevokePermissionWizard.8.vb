@@ -125,7 +125,7 @@ Partial Friend Class RevokePermissionWizard
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "AllSelectedEnumAccounts")
         End Try
     End Sub
-    Private Sub RemoveAccountsClick(sender As System.Object, e As System.EventArgs) Handles RemoveAccountsButton.Click
+    Private Sub RemoveAccountsClick(sender As System.Object, e As System.EventArgs) Handles ShowPermissionsButton.Click
         Dim intCnt As Integer = Nothing
         Try
             If (TargetGrid.Rows.Count > 0) Then
@@ -209,7 +209,7 @@ Partial Friend Class RevokePermissionWizard
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "cmdEditUserProf_Click")
         End Try
     End Sub
-    Private Sub ShowAccountHelpTip(sender As System.Object, e As System.EventArgs) Handles AccountHelpButton.Click
+    Private Sub ShowAccountHelpTip(sender As System.Object, e As System.EventArgs) Handles ClearAccountsButton.Click
         ShowHelpTooltip("Enter user or group account names for which you" + vbCrLf + _
             "would like to Revoke permissions on files/folders. " + vbCrLf + vbCrLf + _
              "Example. " + vbCrLf + _
@@ -217,7 +217,7 @@ Partial Friend Class RevokePermissionWizard
              "For domain account, <Domain Name>\<account Name>" + vbCrLf + _
              "For Local account, <Server Name>\<Account name>", AccountInputTextBox, "Specify User/Group Accounts", ToolTipIcon.Info)
     End Sub
-    Private Sub BrowseAccountsClick(sender As System.Object, e As System.EventArgs) Handles BrowseAccountsButton.Click
+    Private Sub BrowseAccountsClick(sender As System.Object, e As System.EventArgs) Handles BrowseFolderButton.Click
         Dim dlgBrowse As DialogResult
         Dim objAccLoadDlg As New NTFSSECURITYMANAGEMENTSUITE.frmAccLoadDlg()
         dlgBrowse = New Windows.Forms.DialogResult()
