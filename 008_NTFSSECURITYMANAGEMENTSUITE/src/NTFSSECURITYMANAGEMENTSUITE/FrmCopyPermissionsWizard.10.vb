@@ -31,18 +31,18 @@ Partial Public Class FrmCopyPermissionsWizard
                 connOpen = ReportHelpers.OpenConnection(ObjConn, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
                 strSqlQuery = "Update [tblCopyHostsListForObjectEnum] " & _
                                      "Set [TaskName]=" _
-                                     & ReportHelpers.Quotes(newTaskName) & _
+                                     & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(newTaskName) & _
                                      "where [TaskName]=" & _
-                                     ReportHelpers.Quotes(_originalTaskName)
+                                     NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_originalTaskName)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                 connOpen = ReportHelpers.OpenDBConnectionEx(ObjConn, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
                 _TableName = StartupModule.GObj_DataHandler.GetTableResName("Permission Manager")
                 ' In the SQL database, table names carry the prefix returned by GetTableResName.
                 strSqlQuery = "Update [" & _TableName & "tblCopyHostsListForObjectEnum] " & _
                     "Set [TaskName]=" _
-                    & ReportHelpers.Quotes(newTaskName) & _
+                    & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(newTaskName) & _
                     "where [TaskName]=" & _
-                    ReportHelpers.Quotes(_originalTaskName)
+                    NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_originalTaskName)
             End If
             ' If the connection does not open, the update is skipped and nothing is logged.
             If connOpen Then
@@ -77,17 +77,17 @@ Partial Public Class FrmCopyPermissionsWizard
                 connOpen = ReportHelpers.OpenConnection(ObjConn, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
                 strSqlQuery = "Update [tblCopyReportHostInputSettings] " & _
                             "Set [TaskName]=" _
-                            & ReportHelpers.Quotes(newTaskName) & _
+                            & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(newTaskName) & _
                             "where [TaskName]=" & _
-                            ReportHelpers.Quotes(_originalTaskName)
+                            NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_originalTaskName)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                 connOpen = ReportHelpers.OpenDBConnectionEx(ObjConn, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
                 _TableName = StartupModule.GObj_DataHandler.GetTableResName("Permission Manager")
                 strSqlQuery = "Update [" & _TableName & "tblCopyReportHostInputSettings] " & _
                            "Set [TaskName]=" _
-                           & ReportHelpers.Quotes(newTaskName) & _
+                           & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(newTaskName) & _
                            "where [TaskName]=" & _
-                           ReportHelpers.Quotes(_originalTaskName)
+                           NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_originalTaskName)
             End If
             If connOpen Then
 
@@ -116,13 +116,13 @@ Partial Public Class FrmCopyPermissionsWizard
             Dim connOpen As Boolean = False
             Dim Res As Boolean = False
             If ADConnectionManager.BackEndDatabase = 0 Then
-                ReportHelpers.DeleteTableRows("tblCopySearchReports", StartupModule.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & ReportHelpers.Quotes(TaskName))
+                ReportHelpers.DeleteTableRows("tblCopySearchReports", StartupModule.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(TaskName))
                 ObjConn = CreateObject("ADODB.Connection")
                 connOpen = ReportHelpers.OpenConnection(ObjConn, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
             Else
                 ' The SQL back end uses the "PermissionManager" prefix written directly into the
                 ' table name.
-                ReportHelpers.ZapSQLTable("[PermissionManagertblCopySearchReports]", StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & ReportHelpers.Quotes(TaskName))
+                ReportHelpers.ZapSQLTable("[PermissionManagertblCopySearchReports]", StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(TaskName))
                 connOpen = ReportHelpers.OpenDBConnectionEx(ObjConn, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If connOpen Then
@@ -191,7 +191,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
             If connOpen Then
                 rs = CreateObject("ADODB.Recordset")
-                rs = ObjConn.Execute("Select count(*) as FldCount from [tblCopySearchReports] where [TaskName]=" & ReportHelpers.Quotes(TaskName))
+                rs = ObjConn.Execute("Select count(*) as FldCount from [tblCopySearchReports] where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(TaskName))
                 ' A nonzero state means the recordset is open and holds the count row.
                 If rs.state Then
                     If rs("FldCount").Value = 0 Then

@@ -33,11 +33,11 @@ Partial Public Class FrmCopyPermissionsWizard
         Dim Ret As Boolean
         Dim Indx As Integer
 
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.DBType.MSACCESS Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             'make connections to DB connection
             con = CreateObject("ADODB.Connection")
             Ret = OpenConnection(con, GObj_DataHandler.DbName("Permission Manager"))
-        ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.DBType.MSSQLSERVER Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             'make connections to DB connection
             Ret = OpenDBConnectionEx(con, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             DomainSIDXRef = GObj_DataHandler.GetTableResName("Permission Manager")
@@ -45,7 +45,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
         If Ret = True Then
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DBType.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rs = CreateObject("ADODB.Recordset")
 
                 ' The Access table has no prefix; on SQL Server the table name is prefixed with
@@ -53,7 +53,7 @@ Partial Public Class FrmCopyPermissionsWizard
                 Query = "Select * from [tblCopyAccountIndex] where [TaskName] = " & Quotes(TaskName)
                 RecordSetOpened = OpenRecordSet(rs, Query, con, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
 
-            ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.DBType.MSSQLSERVER Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 Query = "Select * from [" & DomainSIDXRef & "tblCopyAccountIndex] where [TaskName] = " & Quotes(TaskName)
                 RecordSetOpened = OpenRecordsetEx(con, rs, Query)
             End If
@@ -78,7 +78,7 @@ Partial Public Class FrmCopyPermissionsWizard
                     rs.MoveNext()
                 Loop
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DBType.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(rs)
                 Else
                     CloseRecordsetEx(rs)
@@ -86,7 +86,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DBType.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(con)
             Else
                 CloseDBConnectionEx(con)
@@ -120,11 +120,11 @@ Partial Public Class FrmCopyPermissionsWizard
         Dim Ret As Boolean
         Dim Indx As Integer
 
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.DBType.MSACCESS Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             'make connections to DB connection
             con = CreateObject("ADODB.Connection")
             Ret = OpenConnection(con, GObj_DataHandler.DbName("Permission Manager"))
-        ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.DBType.MSSQLSERVER Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             'make connections to DB connection
             Ret = OpenDBConnectionEx(con, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             DomainSIDXRef = GObj_DataHandler.GetTableResName("Permission Manager")
@@ -132,13 +132,13 @@ Partial Public Class FrmCopyPermissionsWizard
 
         If Ret = True Then
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DBType.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rs = CreateObject("ADODB.Recordset")
 
                 Query = "Select * from [tblCopyShareIndex] where [TaskName] = " & Quotes(TaskName)
                 RecordSetOpened = OpenRecordSet(rs, Query, con, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
 
-            ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.DBType.MSSQLSERVER Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 Query = "Select * from [" & DomainSIDXRef & "tblCopyShareIndex] where [TaskName] = " & Quotes(TaskName)
                 RecordSetOpened = OpenRecordsetEx(con, rs, Query)
             End If
@@ -163,7 +163,7 @@ Partial Public Class FrmCopyPermissionsWizard
                     rs.MoveNext()
                 Loop
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DBType.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(rs)
                 Else
                     CloseRecordsetEx(rs)
@@ -171,7 +171,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DBType.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(con)
             Else
                 CloseDBConnectionEx(con)
@@ -193,7 +193,7 @@ Partial Public Class FrmCopyPermissionsWizard
         Dim HandleZero As Boolean = False
         Dim RecordSetOpened As Boolean = False
 
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.DBType.MSACCESS Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' Rows saved earlier for this task are removed first, so a save replaces the stored
             ' selection instead of adding to it.
             DeleteTableRows("tblCopyCheckedAccounts", DB, "[TaskName] = " & Quotes(TaskNm))
@@ -212,7 +212,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
         If HandleZero Then
             ''get the record set
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DBType.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rs = CreateObject("ADODB.Recordset")
                 ' The 1=2 filter returns no rows; the recordset only supplies the table's columns
                 ' for AddNew.
@@ -254,14 +254,14 @@ Partial Public Class FrmCopyPermissionsWizard
                     End If
                 Next
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DBType.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(rs)
                 Else
                     CloseRecordsetEx(rs)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DBType.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(cnt)
             Else
                 CloseDBConnectionEx(cnt)

@@ -20,26 +20,26 @@ Partial Public Class FrmCopyPermissionsWizard
 
         ' If the backend is neither Access nor Sql, blnResult stays False and the list is left
         ' unchanged.
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.Backend.Access Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConn = CreateObject("ADODB.Connection")
             blnResult = ReportHelpers.OpenConnection(objConn, StartupModule.GObj_DataHandler.DbName("Power Search"))
-        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.Backend.Sql Then
+        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             blnResult = ReportHelpers.OpenDBConnectionEx(objConn, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
             strResourceName = StartupModule.GObj_DataHandler.GetTableResName("Power Search")
         End If
 
         If blnResult = True Then
 
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.Backend.Access Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objRs = CreateObject("ADODB.Recordset")
                 _IsOpenRecordSet = ReportHelpers.OpenRecordSet(objRs, _
-                                                         "Select * from tblHostsListForObjectEnum where [TaskName] = " & ReportHelpers.Quotes(ComputerThatHasDataMovedOrCopied) _
+                                                         "Select * from tblHostsListForObjectEnum where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ComputerThatHasDataMovedOrCopied) _
                                                          , objConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.Backend.Sql Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' For SQL the table name carries the resource prefix from the data handler and is
                 ' bracketed as one identifier.
                 _IsOpenRecordSet = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(objConn, objRs, "Select * from [" & strResourceName & "tblHostsListForObjectEnum" _
-                                                         & "] where [TaskName] = " & ReportHelpers.Quotes(ComputerThatHasDataMovedOrCopied))
+                                                         & "] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ComputerThatHasDataMovedOrCopied))
             End If
 
             If _IsOpenRecordSet = True Then
@@ -47,7 +47,7 @@ Partial Public Class FrmCopyPermissionsWizard
                     Dim strHostName As String = String.Empty
                     strHostName = CStr(objRs("Host Name").value)
 
-                    If Not ReportHelpers.ISEmpty(strHostName) Then
+                    If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strHostName) Then
                         ' Empty host names and names already in the list are skipped, so the
                         ' caller's list gets no duplicates and keeps its existing entries.
                         If Not HostsList4Permission.Contains(strHostName) Then
@@ -56,7 +56,7 @@ Partial Public Class FrmCopyPermissionsWizard
                     End If
                     objRs.MoveNext()
                 Loop
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.Backend.Access Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' The recordset and the connection are each closed with the helper that
                     ' matches the backend that opened them.
                     ReportHelpers.CloseRecordset(objRs, True)
@@ -64,7 +64,7 @@ Partial Public Class FrmCopyPermissionsWizard
                     ReportHelpers.CloseRecordsetEx(objRs)
                 End If
             End If
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.Backend.Access Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(objConn)
             Else
                 ReportHelpers.CloseDBConnectionEx(objConn)
@@ -84,7 +84,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
 
         If HostsList4Permission.Count > 0 Then
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.Backend.Access Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' For Access the status table has no prefix, so the query reads plain [tblStatus].
                 strTaskName = String.Empty
             End If
@@ -101,8 +101,8 @@ Partial Public Class FrmCopyPermissionsWizard
                 End If
 
                 strQuery = "Select * from [" & strTaskName & "tblStatus]" & _
-                                    "where [Src] = " & ReportHelpers.Quotes("\\" & strhost) & _
-                                     "  And [ReportName] = " & ReportHelpers.Quotes(strReportName)
+                                    "where [Src] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strhost) & _
+                                     "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName)
 
                 ' Returns True as soon as one host has no status row for this report; an empty
                 ' host list returns False.
@@ -167,9 +167,9 @@ Partial Public Class FrmCopyPermissionsWizard
 
             ' The enumerator tables are checked for the active backend before any folders are
             ' collected into them.
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.Backend.Access Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.Backend.Sql Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
@@ -277,7 +277,7 @@ Partial Public Class FrmCopyPermissionsWizard
                 ' taking a parameter.
                 _importFilePath = My.Forms.MainForm.dlgOpenFile.FileName
 
-                If Not ReportHelpers.ISEmpty(_importFilePath) Then
+                If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(_importFilePath) Then
 
                     mobjProcessingDialog = New ProgressDialogController
                     mobjProcessingDialog.DialogCaption = "Importing..."
@@ -319,7 +319,7 @@ Errorhandler:
         Dim ColomputerCollection As New List(Of String)
         Dim pszDomainName As String, pszTrustedDomainName As String, pszComputerName As String, strErrorList As Object = Nothing
 
-        If ReportHelpers.ISEmpty(strFilePathName) Then
+        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilePathName) Then
             ImportUNCFolderPathListFromFile = False
             GoTo ExitRoutine
         End If
@@ -365,12 +365,12 @@ Errorhandler:
                     pszComputerName = String.Empty
 
                     If NTFSSecurityManagementSuiteCommon.mGlob.GB_FullVersion = False Then
-                        If ReportHelpers.GetComputerNameFromUncPath(strValue, strComputerName) Then
+                        If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strValue, strComputerName) Then
                             If Not ColomputerCollection.Contains(strComputerName) Then
-                                If ReportHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, _
+                                If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, _
                                                           pszDomainName, pszTrustedDomainName, strErrorList) = True Then
 
-                                    If ReportHelpers.ISEmpty(pszDomainName) Then
+                                    If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(pszDomainName) Then
 
                                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap)
                                         GoTo NextLine
@@ -395,13 +395,13 @@ Errorhandler:
 
                     End If
 
-                    If ReportHelpers.GetComputerNameFromUncPath(strValue, strComputerName) Then
+                    If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strValue, strComputerName) Then
                         If Not ColomputerCollection.Contains(strComputerName) Then
 
-                            If ReportHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, _
+                            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, _
                                                           pszDomainName, pszTrustedDomainName, strErrorList) = True Then
 
-                                If ReportHelpers.ISEmpty(pszDomainName) Then
+                                If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(pszDomainName) Then
 
                                     MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap)
                                     GoTo NextLine
@@ -430,7 +430,7 @@ Errorhandler:
                     If Not ColomputerCollection.Contains(strComputerName) Then
 
 
-                        If Not ReportHelpers.ISEmpty(pszDomainName) And Not ReportHelpers.ISEmpty(pszTrustedDomainName) Then
+                        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(pszDomainName) And Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(pszTrustedDomainName) Then
                             strDomainName = String.Empty
                             ' The stored domain is "D" followed by the domain and the trusted
                             ' domain joined by a backslash, e.g. "CORP" and "ROOT" give
@@ -522,7 +522,7 @@ Errorhandler:
                 ' refreshing the wizard buttons.
                 _importFilePath = My.Forms.MainForm.dlgOpenFile.FileName
 
-                If Not ReportHelpers.ISEmpty(_importFilePath) Then
+                If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(_importFilePath) Then
                     mobjProcessingDialog = New ProgressDialogController
                     mobjProcessingDialog.DialogCaption = "Importing..."
                     mobjProcessingDialog.DataCollectorObject = Me

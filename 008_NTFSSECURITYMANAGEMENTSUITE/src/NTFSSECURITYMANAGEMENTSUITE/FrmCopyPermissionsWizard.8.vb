@@ -44,27 +44,27 @@ Partial Public Class FrmCopyPermissionsWizard
         Try
             ' Backends other than Access and SqlServer leave bolIsDBOpen False, so nothing is
             ' deleted or written.
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 conHostsForObjectEnum = CreateObject("ADODB.Connection")
                 bolIsDBOpen = ReportHelpers.OpenConnection(conHostsForObjectEnum, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.SqlServer Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 bolIsDBOpen = ReportHelpers.OpenDBConnectionEx(conHostsForObjectEnum, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
 
             If (bolIsDBOpen = True) Then
                 strRepName = strReportID
 
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Old rows are removed only for this task and this Enum Object Type, so rows
                     ' saved for other object types of the same task are kept. 128 is ADO's
                     ' adExecuteNoRecords, so the delete builds no recordset.
-                    conHostsForObjectEnum.Execute("Delete from [tblCopyHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strReportID) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strReportAccessType), , CShort(128))
+                    conHostsForObjectEnum.Execute("Delete from [tblCopyHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportAccessType), , CShort(128))
                     recHostsForObjectEnum = CreateObject("ADODB.Recordset")
                     ' The 1=2 filter opens an empty recordset that still carries the table's
                     ' columns, so AddNew can append without reading existing rows.
                     bolOpenRecordsetAddNewSuccess = ReportHelpers.OpenRecordSet(recHostsForObjectEnum, "Select * from tblCopyHostsListForObjectEnum where 1=2", conHostsForObjectEnum, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.SqlServer Then
-                    conHostsForObjectEnum.Execute("Delete from [PermissionManagertblCopyHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strReportID) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strReportAccessType), , CShort(128))
+                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+                    conHostsForObjectEnum.Execute("Delete from [PermissionManagertblCopyHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportAccessType), , CShort(128))
 
                     bolOpenRecordsetAddNewSuccess = mGlob.OpenRecordsetEx(conHostsForObjectEnum, recHostsForObjectEnum, "Select * from [PermissionManagertblHostsListForObjectEnum] where 1=2")
                 End If
@@ -87,14 +87,14 @@ Partial Public Class FrmCopyPermissionsWizard
                         recHostsForObjectEnum("ProfileName") = strProfileName
                         recHostsForObjectEnum.Update()
                     Next
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(recHostsForObjectEnum, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(recHostsForObjectEnum)
                     End If
 
                 End If
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(conHostsForObjectEnum)
                 Else
                     ReportHelpers.CloseDBConnectionEx(conHostsForObjectEnum)
@@ -127,7 +127,7 @@ Partial Public Class FrmCopyPermissionsWizard
         Try
             ' Unlike the host routines, any backend other than Access takes the SQL Server path
             ' here.
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 conHostsForObjectEnum = CreateObject("ADODB.Connection")
                 bolIsDBOpen = ReportHelpers.OpenConnection(conHostsForObjectEnum, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
             Else
@@ -138,15 +138,15 @@ Partial Public Class FrmCopyPermissionsWizard
             If (bolIsDBOpen = True) Then
                 strScanProfile = strTaskName
 
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Old rows for this task and object type are deleted before the new row is
                     ' added, so saving twice still leaves one row.
-                    conHostsForObjectEnum.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strScanProfile) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strAccountReportAccessType), , CShort(128))
+                    conHostsForObjectEnum.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strScanProfile) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strAccountReportAccessType), , CShort(128))
                     recHostsForObjectEnum = CreateObject("ADODB.Recordset")
                     bolOpenRecordsetAddNewSuccess = ReportHelpers.OpenRecordSet(recHostsForObjectEnum, "Select * from tblGrantHostsListForObjectEnum where 1=2", conHostsForObjectEnum, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
 
                 Else
-                    conHostsForObjectEnum.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strScanProfile) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strAccountReportAccessType), , CShort(128))
+                    conHostsForObjectEnum.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strScanProfile) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strAccountReportAccessType), , CShort(128))
 
                     bolOpenRecordsetAddNewSuccess = mGlob.OpenRecordsetEx(conHostsForObjectEnum, recHostsForObjectEnum, "Select * from [PermissionManagertblGrantHostsListForObjectEnum] where 1=2")
                 End If
@@ -159,13 +159,13 @@ Partial Public Class FrmCopyPermissionsWizard
                     recHostsForObjectEnum("HostOption") = 2
                     recHostsForObjectEnum("ProfileName") = strAccountProfileName
                     recHostsForObjectEnum.Update()
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(recHostsForObjectEnum, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(recHostsForObjectEnum)
                     End If
                 End If
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(conHostsForObjectEnum)
                 Else
                     ReportHelpers.CloseDBConnectionEx(conHostsForObjectEnum)
@@ -190,7 +190,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
         ' The delete matches on TaskName alone, so all accounts saved earlier for the task are
         ' removed, whatever their ReportID.
-        ReportHelpers.DeleteTableRows("tblCopyAccountsList", strDBName, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+        ReportHelpers.DeleteTableRows("tblCopyAccountsList", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
         conUserHostsList = CreateObject("ADODB.Connection")
         If ReportHelpers.OpenConnection(conUserHostsList, strDBName) Then
@@ -202,7 +202,7 @@ Partial Public Class FrmCopyPermissionsWizard
                     recUserHostsList.AddNew()
                     ' TaskName is filled only when the name is not blank after trimming. A blank
                     ' name leaves the column at its default.
-                    If Not ReportHelpers.ISEmpty(Trim(strTaskName)) Then recUserHostsList("TaskName").Value = strTaskName
+                    If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(strTaskName)) Then recUserHostsList("TaskName").Value = strTaskName
                     strDomainName = String.Empty
                     ' The server or domain comes from the Tag of the item's second column, not
                     ' from its text.
@@ -238,7 +238,7 @@ Partial Public Class FrmCopyPermissionsWizard
         Dim recUserHostsList As Object
         Dim strDomainName As String
 
-        ReportHelpers.DeleteTableRows("tblCopyAccountsList", strDBName, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+        ReportHelpers.DeleteTableRows("tblCopyAccountsList", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
         conUserHostsList = CreateObject("ADODB.Connection")
         If ReportHelpers.OpenConnection(conUserHostsList, strDBName) Then
@@ -247,7 +247,7 @@ Partial Public Class FrmCopyPermissionsWizard
                 For intListCount = 0 To objListView.Count - 1 Step 1
                     'Add to List
                     recUserHostsList.AddNew()
-                    If Not ReportHelpers.ISEmpty(Trim(strTaskName)) Then recUserHostsList("TaskName").Value = strTaskName
+                    If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(strTaskName)) Then recUserHostsList("TaskName").Value = strTaskName
                     strDomainName = String.Empty
                     strDomainName = CStr(objListView.Item(intListCount).Text)
 
@@ -280,14 +280,14 @@ Partial Public Class FrmCopyPermissionsWizard
         Dim strDomainName As String
 
         ' Like the Access delete, this matches on TaskName alone.
-        ReportHelpers.ZapSQLTable("[PermissionManagertblCopyAccountsList]", strDBName, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+        ReportHelpers.ZapSQLTable("[PermissionManagertblCopyAccountsList]", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
         If ReportHelpers.OpenDBConnectionEx(conUserHostsList, strDBName) Then
             If mGlob.OpenRecordsetEx(conUserHostsList, recUserHostsList, "Select * from [PermissionManagertblCopyAccountsList] " & "where 1=2") Then
                 For intListCount = 0 To objListView.Count - 1 Step 1
                     'Add to List
                     recUserHostsList.AddNew()
-                    If Not ReportHelpers.ISEmpty(Trim(strTaskName)) Then recUserHostsList("TaskName").Value = strTaskName
+                    If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(strTaskName)) Then recUserHostsList("TaskName").Value = strTaskName
                     strDomainName = String.Empty
                     strDomainName = CStr(objListView.Item(intListCount).Text)
 
@@ -328,26 +328,26 @@ Partial Public Class FrmCopyPermissionsWizard
         bolOpenRecordsetAddNewSuccess = False
 
         Try
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 conHostsForObjectEnum = CreateObject("ADODB.Connection")
                 bolIsDBOpen = ReportHelpers.OpenConnection(conHostsForObjectEnum, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.SqlServer Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 bolIsDBOpen = ReportHelpers.OpenDBConnectionEx(conHostsForObjectEnum, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If (bolIsDBOpen = True) Then
                 ' strScanProfile holds the report ID, so Report Name matches TaskName in the saved
                 ' row.
                 strScanProfile = strReportID
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     ' The delete comes before the insert, so saving again replaces the single row
                     ' instead of adding another.
-                    conHostsForObjectEnum.Execute("Delete from [tblCopyHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strReportID) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strReportAccessType), , CShort(128))
+                    conHostsForObjectEnum.Execute("Delete from [tblCopyHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportAccessType), , CShort(128))
 
                     recHostsForObjectEnum = CreateObject("ADODB.Recordset")
                     bolOpenRecordsetAddNewSuccess = ReportHelpers.OpenRecordSet(recHostsForObjectEnum, "Select * from tblCopyHostsListForObjectEnum where 1=2", conHostsForObjectEnum, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.SqlServer Then
-                    conHostsForObjectEnum.Execute("Delete from [PermissionManagertblCopyHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strReportID) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strReportAccessType), , CShort(128))
+                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+                    conHostsForObjectEnum.Execute("Delete from [PermissionManagertblCopyHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportAccessType), , CShort(128))
                     bolOpenRecordsetAddNewSuccess = mGlob.OpenRecordsetEx(conHostsForObjectEnum, recHostsForObjectEnum, "Select * from [PermissionManagertblCopyHostsListForObjectEnum] where 1=2")
                 End If
 
@@ -362,13 +362,13 @@ Partial Public Class FrmCopyPermissionsWizard
                     recHostsForObjectEnum("HostOption") = intReportHostOption
                     recHostsForObjectEnum("ProfileName") = strProfileName
                     recHostsForObjectEnum.Update()
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(recHostsForObjectEnum, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(recHostsForObjectEnum)
                     End If
                 End If
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(conHostsForObjectEnum)
                 Else
                     ReportHelpers.CloseDBConnectionEx(conHostsForObjectEnum)

@@ -32,20 +32,20 @@ Partial Public Class FrmCopyPermissionsWizard
         Dim bolConnect As Boolean = False
         Dim blnRecordOpened As Boolean = False
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.ACCESS Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' Old rows for the task are deleted before inserting, so saving the same task again
             ' replaces its accounts instead of adding duplicates.
-            Call ReportHelpers.DeleteTableRows("tblCopySelectedAccounts", strDBName, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+            Call ReportHelpers.DeleteTableRows("tblCopySelectedAccounts", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             objConnection = CreateObject("ADODB.Connection")
             bolConnect = ReportHelpers.OpenConnection(objConnection, strDBName)
         Else
-            Call ReportHelpers.ZapSQLTable("[PermissionManagertblCopySelectedAccounts]", strDBName, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+            Call ReportHelpers.ZapSQLTable("[PermissionManagertblCopySelectedAccounts]", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             bolConnect = ReportHelpers.OpenDBConnectionEx(objConnection, strDBName)
         End If
 
 
         If bolConnect Then
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 bmkmappedtoRow = CreateObject("ADODB.Recordset")
                 ' The "where 1=2" filter opens an empty recordset that still has the table's
                 ' columns, so AddNew can insert rows without loading existing data.
@@ -60,7 +60,7 @@ Partial Public Class FrmCopyPermissionsWizard
                     bmkmappedtoRow.AddNew()
                     ' TaskName is written only when it is not blank after trimming. Otherwise the
                     ' column keeps its default.
-                    If Not ReportHelpers.ISEmpty(Trim(strTaskName)) Then
+                    If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(strTaskName)) Then
                         bmkmappedtoRow("TaskName").Value = strTaskName
                     End If
                     ' Each list item must have at least five columns in this order: account name,
@@ -75,7 +75,7 @@ Partial Public Class FrmCopyPermissionsWizard
                     bmkmappedtoRow.Update()
 
                 Next
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseRecordset(bmkmappedtoRow, True)
                 Else
                     Call ReportHelpers.CloseRecordsetEx(bmkmappedtoRow)
@@ -83,7 +83,7 @@ Partial Public Class FrmCopyPermissionsWizard
             End If
 
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call ReportHelpers.CloseConnection(objConnection)
             Else
                 Call ReportHelpers.CloseDBConnectionEx(objConnection)
@@ -93,13 +93,13 @@ Partial Public Class FrmCopyPermissionsWizard
 
 
         ' This closing block runs on every path, including when the connection never opened.
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.ACCESS Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Call ReportHelpers.CloseRecordset(bmkmappedtoRow, True)
         Else
             Call ReportHelpers.CloseRecordsetEx(bmkmappedtoRow)
         End If
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.ACCESS Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Call ReportHelpers.CloseConnection(objConnection)
         Else
             Call ReportHelpers.CloseDBConnectionEx(objConnection)
@@ -121,7 +121,7 @@ Partial Public Class FrmCopyPermissionsWizard
         Dim bolConnect As Boolean = False
         Dim blnRecordOpened As Boolean = False
         Try
-            Call ReportHelpers.ZapSQLTable("[PermissionManagertblCopyAccountsList]", strDBName, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+            Call ReportHelpers.ZapSQLTable("[PermissionManagertblCopyAccountsList]", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             bolConnect = ReportHelpers.OpenDBConnectionEx(em, strDBName)
             If bolConnect Then
                 ' The "where 1=2" filter gives an empty, column-shaped recordset used only for
@@ -131,7 +131,7 @@ Partial Public Class FrmCopyPermissionsWizard
                     For rowIndex = 0 To objListView.Items.Count - 1
 
                         bmkMappedToRow.AddNew()
-                        If Not ReportHelpers.ISEmpty(Trim(strTaskName)) Then
+                        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(strTaskName)) Then
                             bmkMappedToRow("TaskName").Value = strTaskName
                         End If
                         bmkMappedToRow("ServerName").Value = strHostName
@@ -190,23 +190,23 @@ Partial Public Class FrmCopyPermissionsWizard
         If objsourceFolder.Rows.Count = 1 Then
             Exit Sub
         End If
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.ACCESS Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConnection = CreateObject("ADODB.Connection")
-            Call ReportHelpers.DeleteTableRows("tblCopySourceFoldersList", strDBName, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+            Call ReportHelpers.DeleteTableRows("tblCopySourceFoldersList", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
             bolconnect = ReportHelpers.OpenConnection(objConnection, strDBName)
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ' The SQL Server table name carries strPrefix and the Access name does not. For any
             ' other back end, bolconnect stays False and nothing is written.
-            Call ReportHelpers.ZapSQLTable("[" & strPrefix & "tblCopySourceFoldersList]", strDBName, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+            Call ReportHelpers.ZapSQLTable("[" & strPrefix & "tblCopySourceFoldersList]", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             bolconnect = ReportHelpers.OpenDBConnectionEx(objConnection, strDBName)
 
         End If
         If bolconnect Then
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objrecordset = CreateObject("ADODB.Recordset")
                 blnRecordOpened = ReportHelpers.OpenRecordSet(objrecordset, "Select * from [tblCopySourceFoldersList]" & " where 1=2", objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSSQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnRecordOpened = mGlob.OpenRecordsetEx(objConnection, objrecordset, "Select * from [" & strPrefix & "tblCopySourceFoldersList]" & " where 1=2")
             End If
 
@@ -258,16 +258,16 @@ Partial Public Class FrmCopyPermissionsWizard
                         objrecordset.Update()
                     End If
                 Next
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseRecordset(objrecordset, True)
-                ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSSQL Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     Call ReportHelpers.CloseRecordsetEx(objrecordset)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call ReportHelpers.CloseConnection(objConnection)
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSSQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 Call ReportHelpers.CloseDBConnectionEx(objConnection)
             End If
         End If
@@ -302,19 +302,19 @@ Partial Public Class FrmCopyPermissionsWizard
             Exit Sub
         End If
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.ACCESS Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConnection = CreateObject("ADODB.Connection")
-            Call ReportHelpers.DeleteTableRows("tblCopyTargetFoldersList", strDBName, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+            Call ReportHelpers.DeleteTableRows("tblCopyTargetFoldersList", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             bolconnect = ReportHelpers.OpenConnection(objConnection, strDBName)
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSSQL Then
-            Call ReportHelpers.ZapSQLTable("[" & strPrefix & "tblCopyTargetFoldersList]", strDBName, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+            Call ReportHelpers.ZapSQLTable("[" & strPrefix & "tblCopyTargetFoldersList]", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             bolconnect = ReportHelpers.OpenDBConnectionEx(objConnection, strDBName)
         End If
         If bolconnect Then
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objrecordset = CreateObject("ADODB.Recordset")
                 blnRecordOpened = ReportHelpers.OpenRecordSet(objrecordset, "Select * from [tblCopyTargetFoldersList]" & " where 1=2", objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSSQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnRecordOpened = mGlob.OpenRecordsetEx(objConnection, objrecordset, "Select * from [" & strPrefix & "tblCopyTargetFoldersList]" & " where 1=2")
             End If
 
@@ -343,16 +343,16 @@ Partial Public Class FrmCopyPermissionsWizard
                         objrecordset.Update()
                     End If
                 Next
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseRecordset(objrecordset, True)
-                ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSSQL Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     Call ReportHelpers.CloseRecordsetEx(objrecordset)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call ReportHelpers.CloseConnection(objConnection)
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSSQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 Call ReportHelpers.CloseDBConnectionEx(objConnection)
             End If
         End If

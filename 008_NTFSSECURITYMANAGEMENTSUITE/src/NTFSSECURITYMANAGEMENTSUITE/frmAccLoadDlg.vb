@@ -135,7 +135,7 @@ Public Class frmAccLoadDlg
                             Collect(strSharename, strServerName, mGlob.RetrieveDataFromConfiguration(), mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True))
                             _objReferenceNode = objNode
                             _isscanprofile = False
-                            AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), False)
+                            AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), False)
                         Else
                             strDomainName = String.Empty
                             If Not objNode.Parent.Parent Is Nothing Then strDomainName = objNode.Parent.Parent.Text
@@ -144,7 +144,7 @@ Public Class frmAccLoadDlg
                             _objReferenceNode = objNode
                             _isscanprofile = False
 
-                            AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), False)
+                            AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), False)
 
                         End If
                     ElseIf objNode.Parent.Tag = "WKC" Then
@@ -155,7 +155,7 @@ Public Class frmAccLoadDlg
                         _strServerName = strSharename
                         _objReferenceNode = objNode
                         _isscanprofile = False
-                        AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), False)
+                        AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), False)
                     End If
                 End If
             End If
@@ -179,7 +179,7 @@ Public Class frmAccLoadDlg
                             CollectAllUserAndGroupAccounts(strSharename, strServerName, False)
                             _objReferenceNode = objNode
                             _isscanprofile = True
-                            AddDCAllAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                            AddDCAllAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
                         Else
                             strDomainName = String.Empty
                             If Not objNode.Parent Is Nothing Then strDomainName = objNode.Parent.Text
@@ -187,7 +187,7 @@ Public Class frmAccLoadDlg
                             _strServerName = strSharename
                             _objReferenceNode = objNode
                             _isscanprofile = True
-                            AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                            AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
 
 
                         End If
@@ -200,7 +200,7 @@ Public Class frmAccLoadDlg
                         _strServerName = strSharename
                         _objReferenceNode = objNode
                         _isscanprofile = True
-                        AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                        AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
                     Else
 
 
@@ -212,7 +212,7 @@ Public Class frmAccLoadDlg
                         _strServerName = strSharename
                         _objReferenceNode = objNode
                         _isscanprofile = True
-                        AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                        AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
                     End If
                 End If
 
@@ -247,7 +247,7 @@ Public Class frmAccLoadDlg
             Else
                 strTablePath = "[tblstatus]"
             End If
-            If ReportHelpers.HasData("Select [ReportStatus] from " & strTablePath & " where [Src] = " & ReportHelpers.Quotes("\\" & varServers) & " And [ReportName] = " & ReportHelpers.Quotes("Enumeration-UserGroups"), CStr(IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName))) = False Then
+            If ReportHelpers.HasData("Select [ReportStatus] from " & strTablePath & " where [Src] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & varServers) & " And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("Enumeration-UserGroups"), CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName))) = False Then
                 j = j + 1
                 ReDim strUserNames(j)
                 ReDim strLogonUsers(j)
@@ -367,7 +367,7 @@ Public Class frmAccLoadDlg
                             Collect(strSharename, strServerName, mGlob.RetrieveDataFromConfiguration(), mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True))
                             _objReferenceNode = objNode
                             _isscanprofile = False
-                            AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), False)
+                            AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), False)
                         Else
                             strDomainName = String.Empty
                             If Not objNode.Parent.Parent Is Nothing Then strDomainName = objNode.Parent.Parent.Text
@@ -376,7 +376,7 @@ Public Class frmAccLoadDlg
                             _objReferenceNode = objNode
                             _isscanprofile = False
 
-                            AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), False)
+                            AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), False)
 
                         End If
                     ElseIf objNode.Parent.Tag = "WKC" Then
@@ -387,7 +387,7 @@ Public Class frmAccLoadDlg
                         _strServerName = strSharename
                         _objReferenceNode = objNode
                         _isscanprofile = False
-                        AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), False)
+                        AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), False)
                     End If
                 End If
             End If
@@ -411,7 +411,7 @@ Public Class frmAccLoadDlg
                             CollectAllUserAndGroupAccounts(strSharename, strServerName, False)
                             _objReferenceNode = objNode
                             _isscanprofile = True
-                            AddDCAllAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                            AddDCAllAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
                         Else
                             strDomainName = String.Empty
                             If Not objNode.Parent Is Nothing Then strDomainName = objNode.Parent.Text
@@ -419,7 +419,7 @@ Public Class frmAccLoadDlg
                             _strServerName = strSharename
                             _objReferenceNode = objNode
                             _isscanprofile = True
-                            AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                            AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
 
 
                         End If
@@ -432,7 +432,7 @@ Public Class frmAccLoadDlg
                         _strServerName = strSharename
                         _objReferenceNode = objNode
                         _isscanprofile = True
-                        AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                        AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
                     Else
                         Dim strWksname As String
                         strWksname = String.Empty
@@ -442,7 +442,7 @@ Public Class frmAccLoadDlg
                         _strServerName = strSharename
                         _objReferenceNode = objNode
                         _isscanprofile = True
-                        AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                        AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
 
                     End If
 
@@ -577,9 +577,9 @@ Public Class frmAccLoadDlg
             objPPError.GObj_DataHandler = StartupModule.GObj_DataHandler
             objPPError.ConnectionMGRObject = NTFSSecurityManagementSuiteCommon.mVariables.gobjConnectionMGR
             objPPError.PermissionsReportFolderNameWindowHandle = Me.Handle.ToInt32
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.SQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
             Dim strReqUserName As String = String.Empty
@@ -628,10 +628,10 @@ Public Class frmAccLoadDlg
                     AddAllItems()
 
                 Case "AddAllDCAccounts"
-                    Me.AddDCAllAccountsListToListView(ReferenceTreeNode, ServerName, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), ISScanProfile)
+                    Me.AddDCAllAccountsListToListView(ReferenceTreeNode, ServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), ISScanProfile)
 
                 Case "AddAllWKAccounts"
-                    Me.AddAllWksAccountsListToListView(ReferenceTreeNode, ServerName, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), ISScanProfile)
+                    Me.AddAllWksAccountsListToListView(ReferenceTreeNode, ServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), ISScanProfile)
 
             End Select
         Catch ex As Exception
@@ -680,12 +680,12 @@ Public Class frmAccLoadDlg
         Dim strSQLQuery As String = String.Empty
         objBEConnect = Nothing
         rsBEDB = Nothing
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB Then
-            strSQLQuery = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & ReportHelpers.Quotes("\\" & strServerName)
-        ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.SQL Then
-            strSQLQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblDCAllAccounts] where [ServerName] = " & ReportHelpers.Quotes("\\" & strServerName)
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+            strSQLQuery = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+            strSQLQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblDCAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
         End If
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objBEConnect = CreateObject("ADODB.Connection")
             rsBEDB = CreateObject("ADODB.Recordset")
             If ReportHelpers.OpenConnection(objBEConnect, strDBName) Then
@@ -699,7 +699,7 @@ Public Class frmAccLoadDlg
                 End If
             End If
             ReportHelpers.CloseConnection(objBEConnect)
-        ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.SQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.OpenDBConnectionEx(objBEConnect, strDBName) Then
                 If mGlob.OpenRecordsetEx(objBEConnect, rsBEDB, strSQLQuery) Then
                     While Not rsBEDB.EOF
@@ -735,12 +735,12 @@ Public Class frmAccLoadDlg
         Dim strSQLQuery As String = String.Empty
         objBEConnect = Nothing
         rsBEDB = Nothing
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB Then
-            strSQLQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & ReportHelpers.Quotes("\\" & ServerName)
-        ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.SQL Then
-            strSQLQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts] where [ServerName]= " & ReportHelpers.Quotes("\\" & ServerName)
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+            strSQLQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+            strSQLQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
         End If
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objBEConnect = CreateObject("ADODB.Connection")
             rsBEDB = CreateObject("ADODB.Recordset")
             If ReportHelpers.OpenConnection(objBEConnect, strDBName) Then
@@ -754,7 +754,7 @@ Public Class frmAccLoadDlg
                 End If
             End If
             ReportHelpers.CloseConnection(objBEConnect)
-        ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.SQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.OpenDBConnectionEx(objBEConnect, strDBName) Then
                 If mGlob.OpenRecordsetEx(objBEConnect, rsBEDB, strSQLQuery) Then
                     While Not rsBEDB.EOF
@@ -815,9 +815,9 @@ Public Class frmAccLoadDlg
             End If
             strDomainName(intCount) = strReqUserName
             strUserName(intCount) = strReqPassword
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.SQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
             objEnumAccount.Collect(strAccountName, strDomainName, strUserName, IsSharePopupMenu)
@@ -840,9 +840,9 @@ Public Class frmAccLoadDlg
         Dim objsdata As DataSet
         Dim objSqldata As SqlClient.SqlDataAdapter
         Dim objdatatable As DataTable
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strSQLQuery = "Select [Account Name],[Account Type],[ServerName] as [Server Name] from [tblDCAllAccounts] where [ServerName] in  (" & strServerName & ")"
-        ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.SQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strSQLQuery = "Select [Account Name],[Account Type],[ServerName] as [Server Name]  from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblDCAllAccounts] where [ServerName] in  (" & strServerName & ")"
 
         End If
@@ -855,7 +855,7 @@ Public Class frmAccLoadDlg
         Else
             objgrdview.DataSource = Nothing
         End If
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If ReportHelpers.OpenOLEDBConnection(objDBCon, strDBName) Then
                 objData = New OleDb.OleDbDataAdapter(strSQLQuery, objDBCon)
                 objsdata = New Data.DataSet
@@ -866,7 +866,7 @@ Public Class frmAccLoadDlg
                 objgrdview.DataSource = objsdata.Tables("ResultTable")
             End If
             ReportHelpers.CloseOLEDBConnection(objDBCon)
-        ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.SQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.OpenSQLConnection(objSqlCon, "") Then
                 objSqldata = New SqlClient.SqlDataAdapter(strSQLQuery, objSqlCon)
                 objsdata = New Data.DataSet
@@ -1010,7 +1010,7 @@ Public Class frmAccLoadDlg
                                     CollectAllUserAndGroupAccounts(_strServerName, strServerName, False)
                                     ReferenceTreeNode = objNode
                                     ISScanProfile = True
-                                    AddDCAllAccountsListToListView(objNode, _strServerName, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                                    AddDCAllAccountsListToListView(objNode, _strServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
 
                                 Else
                                     strDomainName = String.Empty
@@ -1018,7 +1018,7 @@ Public Class frmAccLoadDlg
                                     LoadEnumeratedUserAndGroupDataToListViewByUserRequest(strDomainName, _strServerName, False)
                                     Me.ServerName = _strServerName
                                     ReferenceTreeNode = objNode
-                                    AddAllWksAccountsListToListView(objNode, _strServerName, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                                    AddAllWksAccountsListToListView(objNode, _strServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
 
                                 End If
                             ElseIf objNode.Parent.Tag = "WKC" Then
@@ -1027,7 +1027,7 @@ Public Class frmAccLoadDlg
                                 LoadEnumeratedUserAndGroupDataToListViewByUserRequest(strWKSName, _strServerName, False)
                                 Me.ServerName = _strServerName
                                 ReferenceTreeNode = objNode
-                                AddAllWksAccountsListToListView(objNode, _strServerName, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                                AddAllWksAccountsListToListView(objNode, _strServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
                             Else
 
                                 strWKSName = String.Empty
@@ -1035,7 +1035,7 @@ Public Class frmAccLoadDlg
                                 LoadEnumeratedUserAndGroupDataToListViewByUserRequest(strWKSName, _strServerName, False)
                                 Me.ServerName = _strServerName
                                 ReferenceTreeNode = objNode
-                                AddAllWksAccountsListToListView(objNode, _strServerName, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                                AddAllWksAccountsListToListView(objNode, _strServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
 
                             End If
 
@@ -1064,7 +1064,7 @@ Public Class frmAccLoadDlg
                         Me.ServerName = _strServerName
                         CollectAllUserAndGroupAccounts(_strServerName, strServerName, False)
                         ReferenceTreeNode = SubNode
-                        AddDCAllAccountsListToListView(SubNode, _strServerName, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                        AddDCAllAccountsListToListView(SubNode, _strServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
 
                     Else
                         strDomainName = String.Empty
@@ -1072,7 +1072,7 @@ Public Class frmAccLoadDlg
                         LoadEnumeratedUserAndGroupDataToListViewByUserRequest(strDomainName, _strServerName, False)
                         Me.ServerName = _strServerName
                         ReferenceTreeNode = SubNode
-                        AddAllWksAccountsListToListView(SubNode, _strServerName, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                        AddAllWksAccountsListToListView(SubNode, _strServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
                     End If
                 ElseIf SubNode.Parent.Tag = "WKC" Then
                     strWKSName = String.Empty
@@ -1080,7 +1080,7 @@ Public Class frmAccLoadDlg
                     LoadEnumeratedUserAndGroupDataToListViewByUserRequest(strWKSName, _strServerName, False)
                     Me.ServerName = _strServerName
                     ReferenceTreeNode = SubNode
-                    AddAllWksAccountsListToListView(SubNode, _strServerName, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                    AddAllWksAccountsListToListView(SubNode, _strServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
 
                 Else
                     strWKSName = String.Empty
@@ -1088,7 +1088,7 @@ Public Class frmAccLoadDlg
                     LoadEnumeratedUserAndGroupDataToListViewByUserRequest(strWKSName, _strServerName, False)
                     Me.ServerName = _strServerName
                     ReferenceTreeNode = SubNode
-                    AddAllWksAccountsListToListView(SubNode, _strServerName, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                    AddAllWksAccountsListToListView(SubNode, _strServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
 
                 End If
 
@@ -1209,7 +1209,7 @@ Public Class frmAccLoadDlg
                             _objReferenceNode = objNode
                             _isscanprofile = False
 
-                            AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), False)
+                            AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), False)
 
                         Else
                             strDomainName = String.Empty
@@ -1218,7 +1218,7 @@ Public Class frmAccLoadDlg
                             _strServerName = strSharename
                             _objReferenceNode = objNode
                             _isscanprofile = False
-                            AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), False)
+                            AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), False)
 
                         End If
                     ElseIf objNode.Parent.Tag = "WKC" Then
@@ -1229,7 +1229,7 @@ Public Class frmAccLoadDlg
                         _strServerName = strSharename
                         _objReferenceNode = objNode
                         _isscanprofile = False
-                        AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), False)
+                        AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), False)
                     End If
                 End If
             End If
@@ -1253,7 +1253,7 @@ Public Class frmAccLoadDlg
                             CollectAllUserAndGroupAccounts(strSharename, strServerName, False)
                             _objReferenceNode = objNode
                             _isscanprofile = True
-                            AddDCAllAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                            AddDCAllAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
 
                         Else
                             strDomainName = String.Empty
@@ -1262,7 +1262,7 @@ Public Class frmAccLoadDlg
                             _strServerName = strSharename
                             _objReferenceNode = objNode
                             _isscanprofile = True
-                            AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                            AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
 
 
                         End If
@@ -1275,7 +1275,7 @@ Public Class frmAccLoadDlg
                         _strServerName = strSharename
                         _objReferenceNode = objNode
                         _isscanprofile = True
-                        AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                        AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
                     Else
                         Dim strWksname As String
                         strWksname = String.Empty
@@ -1285,7 +1285,7 @@ Public Class frmAccLoadDlg
                         _strServerName = strSharename
                         _objReferenceNode = objNode
                         _isscanprofile = True
-                        AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                        AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
                     End If
                 End If
 
@@ -1359,7 +1359,7 @@ Public Class frmAccLoadDlg
                             _objReferenceNode = objNode
                             _isscanprofile = False
 
-                            AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), False)
+                            AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), False)
 
                         Else
                             strDomainName = String.Empty
@@ -1368,7 +1368,7 @@ Public Class frmAccLoadDlg
                             _strServerName = strSharename
                             _objReferenceNode = objNode
                             _isscanprofile = False
-                            AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), False)
+                            AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), False)
 
                         End If
                     ElseIf objNode.Parent.Tag = "WKC" Then
@@ -1379,7 +1379,7 @@ Public Class frmAccLoadDlg
                         _strServerName = strSharename
                         _objReferenceNode = objNode
                         _isscanprofile = False
-                        AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), False)
+                        AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), False)
 
                     End If
                 End If
@@ -1404,7 +1404,7 @@ Public Class frmAccLoadDlg
                             CollectAllUserAndGroupAccounts(strSharename, strServerName, False)
                             _objReferenceNode = objNode
                             _isscanprofile = True
-                            AddDCAllAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                            AddDCAllAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
 
                         Else
                             strDomainName = String.Empty
@@ -1413,7 +1413,7 @@ Public Class frmAccLoadDlg
                             _strServerName = strSharename
                             _objReferenceNode = objNode
                             _isscanprofile = True
-                            AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                            AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
 
 
                         End If
@@ -1426,7 +1426,7 @@ Public Class frmAccLoadDlg
                         _strServerName = strSharename
                         _objReferenceNode = objNode
                         _isscanprofile = True
-                        AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                        AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
                     Else
 
 
@@ -1438,7 +1438,7 @@ Public Class frmAccLoadDlg
                         _strServerName = strSharename
                         _objReferenceNode = objNode
                         _isscanprofile = True
-                        AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseBackEnd.BizDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                        AddAllWksAccountsListToListView(objNode, strSharename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
 
 
                     End If

@@ -115,7 +115,7 @@ Public Class frmAccountFilter
             For Each strServerName In SelectedDC.Keys
                 ' With keys A and B this builds Quotes("\\A") & "," & Quotes("\\B"), which becomes
                 ' the body of the SQL IN list.
-                strSelectedUserGrp = strSelectedUserGrp & ReportHelpers.Quotes("\\" & strServerName) & ","
+                strSelectedUserGrp = strSelectedUserGrp & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName) & ","
             Next
             ' Drops the trailing comma. With no keys the string stays empty.
             If strSelectedUserGrp.EndsWith(",") Then
@@ -138,7 +138,7 @@ Public Class frmAccountFilter
             'Select All Domain Computers
             For Each strServerName In SelServerNames.Keys
                 Dim strDCame As String = strServerName
-                strMemberServers = strMemberServers & ReportHelpers.Quotes("\\" & strDCame) & ","
+                strMemberServers = strMemberServers & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strDCame) & ","
             Next
             If strMemberServers.EndsWith(",") Then
                 strMemberServers = strMemberServers.Remove(strMemberServers.Length - 1, 1)
@@ -236,11 +236,11 @@ Public Class frmAccountFilter
                 ''Load All user and Group Accounts
                 ' All user and Group Accounts load
                 For Each strServerName In SelectedDC.Keys
-                    strSelectedUserGrp = strSelectedUserGrp & ReportHelpers.Quotes("\\" & strServerName) & ","
+                    strSelectedUserGrp = strSelectedUserGrp & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName) & ","
                 Next
                 For Each strServerName In SelServerNames.Keys
                     Dim strServer As String = strServerName
-                    strMemberServers = strMemberServers & ReportHelpers.Quotes("\\" & strServer) & ","
+                    strMemberServers = strMemberServers & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServer) & ","
                 Next
                 If strSelectedUserGrp.EndsWith(",") Then
                     strSelectedUserGrp = strSelectedUserGrp.Remove(strSelectedUserGrp.Length - 1, 1)
@@ -255,7 +255,7 @@ Public Class frmAccountFilter
             Else
                 'Load all by clearing the filter
                 For Each key1 In SelectedDC.Keys
-                    strSelectedUserGrp = strSelectedUserGrp & ReportHelpers.Quotes("\\" & key1) & ","
+                    strSelectedUserGrp = strSelectedUserGrp & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & key1) & ","
                 Next
                 If strSelectedUserGrp.EndsWith(",") Then
                     strSelectedUserGrp = strSelectedUserGrp.Remove(strSelectedUserGrp.Length - 1, 1)
@@ -264,7 +264,7 @@ Public Class frmAccountFilter
                 ' of the previous search.
                 LoadDCAllAccountsListToListView(AccountsGrid, strSelectedUserGrp, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
                 For Each key2 In SelServerNames.Keys
-                    strMemberServers = strMemberServers & ReportHelpers.Quotes("\\" & key2) & ","
+                    strMemberServers = strMemberServers & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & key2) & ","
                 Next
                 If strMemberServers.EndsWith(",") Then
                     strMemberServers = strMemberServers.Remove(strMemberServers.Length - 1, 1)
@@ -343,11 +343,11 @@ Public Class frmAccountFilter
             ''Load All user and Group Accounts
             For Each key In SelectedDC.Keys
                 ' One query is run per key, each with a single-item IN list.
-                strSelectedUserGrp = ReportHelpers.Quotes("\\" & key)
+                strSelectedUserGrp = NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & key)
                 LoadDCAllAccountsListToListView(AccountsGrid, strSelectedUserGrp, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
             Next
             For Each key1 In SelServerNames.Keys
-                strSelectedUserGrp = ReportHelpers.Quotes("\\" & key1)
+                strSelectedUserGrp = NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & key1)
                 LoadAllAccountsListToListView(AccountsGrid, strSelectedUserGrp, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
             Next
         Catch ex As Exception

@@ -513,7 +513,7 @@ Public Class frmAccountSelectionforReplace
                 End With
                 AccountNameTextBox.Text = String.Empty
             Else
-                MessageBox.Show(NtfsSecurityReports.ReportHelpers.Quotes(strAccountName) + " already exists in the list.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show(NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strAccountName) + " already exists in the list.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
         Else
             MessageBox.Show("Enter a valid account name in Domain Name\Account Name format.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -946,7 +946,7 @@ Public Class frmAccountSelectionforReplace
                                     SelectedAccountsGrid.Rows(rowindex).Cells(2).Style.ForeColor = Color.Blue
                                     SelectedAccountsGrid.Rows(rowindex).Cells(2).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
                                 Else
-                                    MessageBox.Show(NtfsSecurityReports.ReportHelpers.Quotes(selectedNode) + " already exists in the list.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                                    MessageBox.Show(NTFSSecurityManagementSuiteCommon.mGlob.Quotes(selectedNode) + " already exists in the list.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 End If
                             Next
                             SelectedAccountsGrid.ClearSelection()

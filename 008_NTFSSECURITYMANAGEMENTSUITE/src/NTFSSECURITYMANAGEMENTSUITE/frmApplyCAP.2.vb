@@ -205,11 +205,11 @@ Partial Public Class frmApplyCAP
         ' stops the add.
         If GB_FullVersion = False Then
 
-            If ReportHelpers.GetComputerNameFromUncPath(strPath, strComputerName) = True Then
+            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strPath, strComputerName) = True Then
 
-                If ReportHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, strScanDomainName, strDomainControllerName, Args4) = True Then
+                If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, strScanDomainName, strDomainControllerName, Args4) = True Then
 
-                    If ReportHelpers.ISEmpty(strScanDomainName) Then
+                    If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strScanDomainName) Then
                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, GStr_MsgCap)
                         Exit Sub
                     End If
@@ -227,13 +227,13 @@ Partial Public Class frmApplyCAP
 
             End If
         End If
-        If ReportHelpers.GetComputerNameFromUncPath(strPath, strComputerName) = True Then
+        If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strPath, strComputerName) = True Then
             Dim strDc, strAdsPath As String
             strAdsPath = Nothing
             strDc = Nothing
-            If ReportHelpers.GetComputerDomainName(strComputerName, strAdsPath, strDc, True, Me.Handle.ToInt32, strScanDomainName, strDomainControllerName, Args4) = True Then
+            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strComputerName, strAdsPath, strDc, True, Me.Handle.ToInt32, strScanDomainName, strDomainControllerName, Args4) = True Then
 
-                If ReportHelpers.ISEmpty(strScanDomainName) Then
+                If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strScanDomainName) Then
                     MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, GStr_MsgCap)
                     Exit Sub
                 End If
@@ -251,7 +251,7 @@ Partial Public Class frmApplyCAP
 
 
         'Calculate Domain and Domain Controller Names
-        If ReportHelpers.ISEmpty(strScanDomainName) = False And ReportHelpers.ISEmpty(strDomainControllerName) = False Then
+        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strScanDomainName) = False And NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomainControllerName) = False Then
             ' The domain is written to the row only when both the domain and the domain controller
             ' names were found. Otherwise the row gets an empty domain, which ValidateShareList
             ' rejects when mixed with named domains.
@@ -373,13 +373,13 @@ err_handler:
                             ' In the evaluation build the lookup runs here and again at
                             ' L_Validation, so each share is queried twice.
                             If GB_FullVersion = False Then
-                                If ReportHelpers.GetComputerNameFromUncPath(strSharePath, strComputerName) = True Then
+                                If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strSharePath, strComputerName) = True Then
                                     ' objDupshareList holds computers whose domain lookup failed.
                                     ' Later shares on the same computer are skipped with no
                                     ' repeated lookup or message.
                                     If objDupshareList.Contains(strComputerName) = False Then
-                                        If ReportHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, strDomainName, strDcName, Args4) = True Then
-                                            If ReportHelpers.ISEmpty(strDomainName) = False Then
+                                        If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, strDomainName, strDcName, Args4) = True Then
+                                            If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomainName) = False Then
                                                 GoTo L_Validation
                                             Else
                                                 MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, GStr_MsgCap)
@@ -403,10 +403,10 @@ err_handler:
                             End If
 L_Validation:
 
-                            If ReportHelpers.GetComputerNameFromUncPath(strSharePath, strComputerName) = True Then
+                            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strSharePath, strComputerName) = True Then
                                 If objDupshareList.Contains(strComputerName) = False Then
-                                    If ReportHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, strDomainName, strDcName, Args4) = True Then
-                                        If ReportHelpers.ISEmpty(strDomainName) = False Then
+                                    If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, strDomainName, strDcName, Args4) = True Then
+                                        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomainName) = False Then
                                             GoTo L_All_Set
                                         Else
                                             MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, GStr_MsgCap)

@@ -388,9 +388,9 @@ Partial Public Class frmApplyCAP
                         ObjShareFolderInfo = Nothing
 
                         'Used as there is a problem when same shared folder is selected second time even if it is not there.
-                        If NtfsSecurityReports.ReportHelpers.GetComputerNameFromUncPath(strSharePath, GStr_ComputerName) Then
-                            NtfsSecurityReports.ReportHelpers.GetComputerDomainName(GStr_ComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, pProgressbarInterface.GStr_DomainName, GStr_ComputerDomainName, obj_PickerScDp)
-                            If NtfsSecurityReports.ReportHelpers.ISEmpty(pProgressbarInterface.GStr_DomainName) Then
+                        If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strSharePath, GStr_ComputerName) Then
+                            NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(GStr_ComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, pProgressbarInterface.GStr_DomainName, GStr_ComputerDomainName, obj_PickerScDp)
+                            If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(pProgressbarInterface.GStr_DomainName) Then
                                 MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, GStr_MsgCap)
                                 Exit Sub
                             End If
@@ -427,9 +427,9 @@ Partial Public Class frmApplyCAP
                             intSubFolderLevel = ObjShareFolderInfo.SubFolderLevel
                             ObjShareFolderInfo = Nothing
                             'Used as there is a problem when same shared folder is selected second time even if it is not there.
-                            If NtfsSecurityReports.ReportHelpers.GetComputerNameFromUncPath(strSharePath, GStr_ComputerName) Then
-                                NtfsSecurityReports.ReportHelpers.GetComputerDomainName(GStr_ComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, pProgressbarInterface.GStr_DomainName, GStr_ComputerDomainName, obj_PickerScDp)
-                                If NtfsSecurityReports.ReportHelpers.ISEmpty(pProgressbarInterface.GStr_DomainName) Then
+                            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strSharePath, GStr_ComputerName) Then
+                                NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(GStr_ComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, pProgressbarInterface.GStr_DomainName, GStr_ComputerDomainName, obj_PickerScDp)
+                                If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(pProgressbarInterface.GStr_DomainName) Then
                                     MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, GStr_MsgCap)
                                     Exit Sub
                                 End If

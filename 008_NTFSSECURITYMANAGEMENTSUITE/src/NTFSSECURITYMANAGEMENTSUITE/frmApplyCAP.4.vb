@@ -42,12 +42,12 @@ Partial Public Class frmApplyCAP
 
             If ADConnectionManager.BackEndDatabase = 0 Then
                 objRS = CreateObject("ADODB.Recordset")
-                blnSuccess = ReportHelpers.OpenRecordSet(objRS, "Select * from tblHostsListForObjectEnum where [TaskName] = " & ReportHelpers.Quotes(mstrSelecteditemofSearch), _
+                blnSuccess = ReportHelpers.OpenRecordSet(objRS, "Select * from tblHostsListForObjectEnum where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mstrSelecteditemofSearch), _
                                         objDBConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                 blnSuccess = mGlob.OpenRecordsetEx(objDBConnection, objRS, "Select * from " _
                                              & "[" & mstrTablename & "tblHostsListForObjectEnum]" _
-                                             & " where [TaskName] = " & ReportHelpers.Quotes(mstrSelecteditemofSearch))
+                                             & " where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mstrSelecteditemofSearch))
             End If
 
             ' The recordset is closed only when it was opened, but the connection is closed either
@@ -56,7 +56,7 @@ Partial Public Class frmApplyCAP
                 While (Not objRS.eof)
                     Dim mstrFolderPath As String = String.Empty
                     mstrFolderPath = objRS("Host Name").value
-                    If (ReportHelpers.ISEmpty(mstrFolderPath) = False) Then
+                    If (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(mstrFolderPath) = False) Then
                         If (HostsInfoArray.Contains(mstrFolderPath) = False) Then
                             HostsInfoArray.Add(mstrFolderPath)
                         End If
@@ -110,8 +110,8 @@ Partial Public Class frmApplyCAP
                     Computerobjectname = (Mid(strHostName, 2))
                 End If
                 strSqlquery = "Select * from [" & strTableName & "tblStatus]" _
-                               & "where [Src] = " & ReportHelpers.Quotes("\\" & Computerobjectname) _
-                               & "  And [ReportName] = " & ReportHelpers.Quotes(strPath)
+                               & "where [Src] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & Computerobjectname) _
+                               & "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strPath)
 
                 bRecCount = ReportHelpers.HasData(strSqlquery, strDbName)
                 If bRecCount = False Then
@@ -133,7 +133,7 @@ Archifound:
         If My.Forms.MainForm.dlgOpenFile.ShowDialog() = Windows.Forms.DialogResult.OK Then
             _importFilePath = My.Forms.MainForm.dlgOpenFile.FileName
 
-            If ReportHelpers.ISEmpty(_importFilePath) = False Then
+            If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(_importFilePath) = False Then
                 ' A new controller is created for each import; Prepare uses it to report progress
                 ' and to close the dialog.
                 mobjProcessingDialog = New ProgressDialogController
@@ -171,7 +171,7 @@ errHand:
         Dim errComputerName As Object = Nothing
         Dim FailedComputerNameList As New List(Of String)
 
-        If (ReportHelpers.ISEmpty(strFilePathName)) Then
+        If (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilePathName)) Then
             GoTo archiFound
         End If
 
@@ -215,11 +215,11 @@ errHand:
                     strError = String.Empty
 
                     If (GB_FullVersion = False) Then
-                        If (ReportHelpers.GetComputerNameFromUncPath(mstrResourcePath, strComputer)) Then
+                        If (NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(mstrResourcePath, strComputer)) Then
                             If (FailedComputerNameList.Contains(strComputer) = False) Then
-                                If (ReportHelpers.GetComputerDomainName(strComputer, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomain, strHostName, _
+                                If (NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strComputer, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomain, strHostName, _
                                    errComputerName)) Then
-                                    If ReportHelpers.ISEmpty(strDomain) Then
+                                    If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomain) Then
                                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
                                         GoTo lblNext
                                     End If
@@ -241,11 +241,11 @@ errHand:
                         End If
                     End If
 
-                    If (ReportHelpers.GetComputerNameFromUncPath(mstrResourcePath, strComputer)) Then
+                    If (NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(mstrResourcePath, strComputer)) Then
                         If (FailedComputerNameList.Contains(strComputer) = False) Then
-                            If (ReportHelpers.GetComputerDomainName(strComputer, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomain, strHostName, _
+                            If (NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strComputer, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomain, strHostName, _
                                errComputerName)) Then
-                                If ReportHelpers.ISEmpty(strDomain) Then
+                                If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomain) Then
                                     MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
                                     GoTo lblNext
                                 End If
@@ -269,7 +269,7 @@ errHand:
                     ' A computer whose domain lookup failed once is not retried during this
                     ' import; its later paths are dropped without another message.
                     If (FailedComputerNameList.Contains(strComputer) = False) Then
-                        If (ReportHelpers.ISEmpty(strDomain) = False And ReportHelpers.ISEmpty(strHostName) = False) Then
+                        If (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomain) = False And NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strHostName) = False) Then
                             Dim strFolderPath As String = String.Empty
                             strFolderPath = "D" & strDomain & "\" & strHostName
                             ' A path is listed only if it exists as either a folder or a file.
@@ -377,7 +377,7 @@ errHand_Render:
             Dim gstrCurrentDomainController As String = String.Empty
             ' Only the first grid row is used: cell 0 holds the path and cell 1 the domain passed
             ' to GetDCName. An empty grid throws here, and the error is only logged.
-            ReportHelpers.GetComputerNameFromUncPath(FolderGrid.Rows(0).Cells(0).Value, _computerName)
+            NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(FolderGrid.Rows(0).Cells(0).Value, _computerName)
 
 
             Dim mobjReport As Object

@@ -97,10 +97,10 @@ Partial Public Class frmApplyCAP
             connection = CreateObject("ADODB.Connection")
             ' Saved rows for this task name are removed before the new ones are written, so saving
             ' again replaces the folder list instead of duplicating it.
-            Call ReportHelpers.DeleteTableRows("tblApplyCAPSharedFoldersList", strConnection, "[TaskName] = " & ReportHelpers.Quotes(strSearchName))
+            Call ReportHelpers.DeleteTableRows("tblApplyCAPSharedFoldersList", strConnection, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strSearchName))
             b = ReportHelpers.OpenConnection(connection, strConnection)
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            Call ReportHelpers.ZapSQLTable("[" & strTableResName & "tblApplyCAPSharedFoldersList]", strConnection, "[TaskName] = " & ReportHelpers.Quotes(strSearchName))
+            Call ReportHelpers.ZapSQLTable("[" & strTableResName & "tblApplyCAPSharedFoldersList]", strConnection, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strSearchName))
             b = ReportHelpers.OpenDBConnectionEx(connection, strConnection)
         End If
 
@@ -181,10 +181,10 @@ Partial Public Class frmApplyCAP
 
         If ADConnectionManager.BackEndDatabase = 0 Then
             connection = CreateObject("ADODB.Connection")
-            Call ReportHelpers.DeleteTableRows("tblCentralPolicyDetails", strConnection, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+            Call ReportHelpers.DeleteTableRows("tblCentralPolicyDetails", strConnection, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             b = ReportHelpers.OpenConnection(connection, strConnection)
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            Call ReportHelpers.ZapSQLTable("[" & strTableResName & "tblCentralPolicyDetails]", strConnection, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+            Call ReportHelpers.ZapSQLTable("[" & strTableResName & "tblCentralPolicyDetails]", strConnection, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             b = ReportHelpers.OpenDBConnectionEx(connection, strConnection)
         End If
 
@@ -317,10 +317,10 @@ Partial Public Class frmApplyCAP
         If bConnection Then
             If ADConnectionManager.BackEndDatabase = 0 Then
                 rs = CreateObject("ADODB.Recordset")
-                strSQL = "Select * from [tblCentralPolicyDetails] where [TaskName] = " & ReportHelpers.Quotes(ReportName)
+                strSQL = "Select * from [tblCentralPolicyDetails] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReportName)
                 bRecordset = ReportHelpers.OpenRecordSet(rs, strSQL, conn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                strSQL = "Select * from [" & strDefaultTableResName & "tblCentralPolicyDetails] where [TaskName] = " & ReportHelpers.Quotes(ReportName)
+                strSQL = "Select * from [" & strDefaultTableResName & "tblCentralPolicyDetails] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReportName)
 
                 bRecordset = mGlob.OpenRecordsetEx(conn, rs, strSQL)
             End If

@@ -161,12 +161,12 @@ Partial Public Class frmApplyCAP
             End If
             ' Access and the other backend use different close helpers for both the recordset and
             ' the connection, so keep each pair matched to the backend.
-            If ADConnectionManager.BackEndDatabase = DBType.accessdb Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 DataAccessLayer.DatabaseHelper.CloseRecordset(rs, True)
             Else
                 DataAccessLayer.DatabaseHelper.CloseRecordsetEx(rs)
             End If
-            If ADConnectionManager.BackEndDatabase = DBType.accessdb Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 DataAccessLayer.DatabaseHelper.CloseConnection(cn)
             Else
                 DataAccessLayer.DatabaseHelper.CloseDBConnectionEx(cn)

@@ -124,9 +124,9 @@ Partial Public Class frmBRWizard
         tvwDomServers.Enabled = False
 
         ' Only the Jet and SQL Server back ends get a table check; any other back end skips it.
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSJet Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             StartupModule.GObj_DataHandler.CheckDb("Reports")
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSSQL_SERVER Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             StartupModule.GObj_DataHandler.CheckSQLDBTables("Reports")
         End If
 
@@ -191,9 +191,9 @@ Partial Public Class frmBRWizard
         cmdCancel.Enabled = False
 
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSJet Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSSQL_SERVER Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
         End If
 

@@ -215,7 +215,7 @@ ErrorHandler:
                 MsgBox("Please select a scan profile.", MsgBoxStyle.Information, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap)
                 Exit Sub
             ElseIf Not NTFSSecurityManagementSuiteCommon.mGlob.GB_FullVersion Then
-                If Not ReportHelpers.ISEmpty(strTmpRelDomSerParam) Then
+                If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strTmpRelDomSerParam) Then
                     Dim RetValue As Boolean
                     RetValue = ReportHelpers.LookupEvaluationDomainList(CStr(strTmpRelDomSerParam), NTFSSecurityManagementSuiteCommon.mVariables.gvarAppEvaluationDomainList)
                     If RetValue = False Then

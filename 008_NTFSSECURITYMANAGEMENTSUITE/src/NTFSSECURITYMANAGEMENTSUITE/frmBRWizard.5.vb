@@ -133,7 +133,7 @@ Partial Public Class frmBRWizard
                     ' This jump still clears the input fields.
                     GoTo ResetFields
                 End If
-                objADcon.Execute("insert into tbltCustomList (ReportID,NodeText,NodeTag) values (" & ReportHelpers.Quotes(_reportSelection.ReportKey) & "," & ReportHelpers.Quotes(accountNameInNTFSFormat) & "," & ReportHelpers.Quotes(strNodeTag) & ")", , CShort(128))
+                objADcon.Execute("insert into tbltCustomList (ReportID,NodeText,NodeTag) values (" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_reportSelection.ReportKey) & "," & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(accountNameInNTFSFormat) & "," & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strNodeTag) & ")", , CShort(128))
                 ReportHelpers.CloseConnection(objADcon)
             Else
                 If ReportHelpers.OpenDBConnectionEx(objADcon, StartupModule.GObj_DataHandler.SingleSQLDbName("Schedule")) = False Then
@@ -141,7 +141,7 @@ Partial Public Class frmBRWizard
                 End If
                 ' The SQL back end prefixes the table name with the configured table and resource
                 ' names; the other back end uses tbltCustomList as is.
-                objADcon.Execute("insert into [" & ADConnectionManager.GetSQLTablesName & StartupModule.GObj_DataHandler.GetTableResName("Schedule") & "tbltCustomList] (ReportID,NodeText,NodeTag) values (" & ReportHelpers.Quotes(_reportSelection.ReportKey) & "," & ReportHelpers.Quotes(accountNameInNTFSFormat) & "," & ReportHelpers.Quotes(strNodeTag) & ")", , CShort(128))
+                objADcon.Execute("insert into [" & ADConnectionManager.GetSQLTablesName & StartupModule.GObj_DataHandler.GetTableResName("Schedule") & "tbltCustomList] (ReportID,NodeText,NodeTag) values (" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_reportSelection.ReportKey) & "," & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(accountNameInNTFSFormat) & "," & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strNodeTag) & ")", , CShort(128))
                 ReportHelpers.CloseDBConnectionEx(objADcon)
             End If
 
@@ -181,7 +181,7 @@ ResetFields:
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         ' Matches rows the way LoadAccounts reads them: this report, no TaskName, and NodeText
         ' compared in lower case like the node key.
-        ReportHelpers.DeleteTableRows("tbltCustomList", StartupModule.GObj_DataHandler.DbName("Schedule"), "[ReportID] = " & ReportHelpers.Quotes(_reportSelection.ReportKey) & " and [TaskName] is null and lcase([NodeText]) = " & LCase$(ReportHelpers.Quotes(strLCaseKey)))
+        ReportHelpers.DeleteTableRows("tbltCustomList", StartupModule.GObj_DataHandler.DbName("Schedule"), "[ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_reportSelection.ReportKey) & " and [TaskName] is null and lcase([NodeText]) = " & LCase$(NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strLCaseKey)))
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
         tvwAccounts.Nodes.RemoveByKey((strLCaseKey))
@@ -432,7 +432,7 @@ CheckQualifiedName:
         ReportHelpers.OpenConnection(objADCon, StartupModule.GObj_DataHandler.DbName("Schedule"))
         objRs.CursorLocation = 3
         ' Only rows for this report with no TaskName are the wizard's custom-list entries.
-        ReportHelpers.OpenRecordSet(objRs, "Select * from tbltCustomList where [ReportID] = " & ReportHelpers.Quotes(_reportSelection.ReportKey) & " and  [TaskName] is null", objADCon, ReportHelpers.CursorTypes.adOpenDynamic, ReportHelpers.LockTypes.adLockPessimistic)
+        ReportHelpers.OpenRecordSet(objRs, "Select * from tbltCustomList where [ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_reportSelection.ReportKey) & " and  [TaskName] is null", objADCon, ReportHelpers.CursorTypes.adOpenDynamic, ReportHelpers.LockTypes.adLockPessimistic)
 
         While Not objRs.EOF
             tnX = tvwAccounts.Nodes.Add(LCase(objRs("NodeText").value), objRs("NodeText").Value)

@@ -74,9 +74,9 @@ Partial Public Class frmBRWizard
         Dim ReportNo As Short
         Try
             ' With any other backend nothing is deleted, but the selection is still saved.
-            If (ADConnectionManager.BackEndDatabase = eBackEndDatabase.eMSAccess) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 ReportHelpers.DeleteTableRows("tblReportConfig", StartupModule.GObj_DataHandler.DbName("Reports"), "[TaskName] is null")
-            ElseIf (ADConnectionManager.BackEndDatabase = eBackEndDatabase.eMSSQLServer) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                 ReportHelpers.ZapSQLTable("[" + ADConnectionManager.GetSQLTablesName() + StartupModule.GObj_DataHandler.GetTableResName("Reports") + "tblReportConfig]", StartupModule.GObj_DataHandler.SingleSQLDbName("Reports"), "[TaskName] is null")
             End If
             ' "Report12" gives 12, and keys below 300 pass True. A key that is not "Report"

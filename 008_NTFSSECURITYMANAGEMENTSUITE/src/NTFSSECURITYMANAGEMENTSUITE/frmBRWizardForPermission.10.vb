@@ -192,17 +192,17 @@ Partial Public Class frmBRWizardForPermission
                     Dim strTarget As String = String.Empty
 
                     If mGlob.GB_FullVersion = False Then
-                        If ReportHelpers.GetComputerNameFromUncPath(strShare, strSvrName) Then
+                        If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strShare, strSvrName) Then
                             ' lstScanned only holds servers whose domain lookup failed. Later
                             ' shares on those servers are skipped without another lookup or
                             ' message.
                             If lstScanned.Contains(strSvrName) Then
                                 Continue For
                             End If
-                            If ReportHelpers.GetComputerDomainName(strSvrName, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomain, strTarget, objInterface) Then
+                            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strSvrName, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomain, strTarget, objInterface) Then
                                 ' The lookup worked but returned no domain. The server is not
                                 ' recorded, so each share on it shows this message again.
-                                If ReportHelpers.ISEmpty(strDomain) Then
+                                If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomain) Then
                                     MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
                                     ScopeComboBox.Text = "--Select a Profile--"
                                     Continue For
@@ -227,12 +227,12 @@ Partial Public Class frmBRWizardForPermission
                         End If
                     End If
 
-                    If ReportHelpers.GetComputerNameFromUncPath(strShare, strSvrName) Then
+                    If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strShare, strSvrName) Then
                         If lstScanned.Contains(strSvrName) Then
                             Continue For
                         End If
-                        If ReportHelpers.GetComputerDomainName(strSvrName, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomain, strTarget, objInterface) Then
-                            If ReportHelpers.ISEmpty(strDomain) Then
+                        If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strSvrName, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomain, strTarget, objInterface) Then
+                            If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomain) Then
                                 MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
                                 ScopeComboBox.Text = "--Select a Profile--"
                                 Continue For

@@ -70,7 +70,7 @@ Partial Public Class frmBRWizardForPermission
 
         ' The folder value is quoted by ReportHelpers.Quotes. The table name is built from the SQL
         ' table prefix plus the resource path, which is empty for backend 0.
-        sSQL = "Select * from [" & ADConnectionManager.GetSQLTablesName() & tstrDbFullResPath & "tblSharedFoldersList] where [ReportID] = " & ReportHelpers.Quotes(strCurrentFolder)
+        sSQL = "Select * from [" & ADConnectionManager.GetSQLTablesName() & tstrDbFullResPath & "tblSharedFoldersList] where [ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strCurrentFolder)
         If blnToggle Then 'Opens the recordset.
             'Create the recordset.
             If ADConnectionManager.BackEndDatabase = 0 Then
@@ -88,7 +88,7 @@ Partial Public Class frmBRWizardForPermission
                 Do While Not adoRs.EOF
                     cFolderPath = adoRs("Folder Path").Value
 
-                    If ReportHelpers.GetComputerNameFromUncPath(cFolderPath, StrUNCComputerName) = False Then
+                    If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(cFolderPath, StrUNCComputerName) = False Then
                         ' When no computer name can be taken from the path, the whole path is
                         ' treated as the computer and the row is labelled as covering all of its
                         ' shares.
@@ -255,7 +255,7 @@ GetNextRecord:
         Dim blnEOF As Boolean
 
         'Check for empty strReportID and strTaskName, If both empty dont perform the operation
-        If Not ReportHelpers.ISEmpty(strReportID) Or Not ReportHelpers.ISEmpty(strTaskName) Then
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strReportID) Or Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strTaskName) Then
             'Create the connection reference
             If ADConnectionManager.BackEndDatabase = 0 Then
                 adoCon = CreateObject("ADODB.Connection")
@@ -276,20 +276,20 @@ GetNextRecord:
                 cSQL = "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName() & strResName & "tblFolderPermReportLevelOptions] "
 
                 'For strReportID
-                If Not ReportHelpers.ISEmpty(strReportID) Then
+                If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strReportID) Then
                     'Setting the value to cwhere veriable 
-                    cWhere = "WHERE [ReportID] = " & ReportHelpers.Quotes(strReportID)
+                    cWhere = "WHERE [ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID)
                 End If
 
                 'Added for New version 5.0
-                If Not ReportHelpers.ISEmpty(strTaskName) Then
-                    If Not ReportHelpers.ISEmpty(cWhere) Then 'Added for New version 5.0
-                        cWhere = cWhere & " AND [TaskName] = " & ReportHelpers.Quotes(strTaskName)
+                If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strTaskName) Then
+                    If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(cWhere) Then 'Added for New version 5.0
+                        cWhere = cWhere & " AND [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName)
                     Else
                         ' Starts with a space because the base query may not supply one. With only
                         ' a report ID the filter is that ID, and with both values they are
                         ' combined with AND.
-                        cWhere = " WHERE [TaskName] = " & ReportHelpers.Quotes(strTaskName)
+                        cWhere = " WHERE [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName)
                     End If
                 End If
 

@@ -186,7 +186,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                             ' Users and groups are enumerated only when some selected controller
                             ' has no status row yet. IIf evaluates both arguments, so both
                             ' database names are looked up whatever the back end.
-                            If AnyNodeMissingStatus(tvwSelected.Nodes("dc"), "Reports-Enumeration-UserGroups", IIf(ADConnectionManager.BackEndDatabase = BackEnd.DATABASE, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
+                            If AnyNodeMissingStatus(tvwSelected.Nodes("dc"), "Reports-Enumeration-UserGroups", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
                                 If tvwSelected.Nodes("dc").FirstNode IsNot Nothing Then
                                     PrepareUserGroupEnumeration()
                                 End If
@@ -201,7 +201,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                             End If
                         Else
                             Cursor.Current = Cursors.WaitCursor
-                            If AnyNodeMissingStatus(tvwSelected.Nodes("shares"), "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = BackEnd.DATABASE, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
+                            If AnyNodeMissingStatus(tvwSelected.Nodes("shares"), "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
                                 CollectSelectedShares2()
                             End If
                             LoadSharesFromDatabase(FL2Arr, StartupModule.GObj_DataHandler.DbName("Enumerator"), _selectedShares)
@@ -245,7 +245,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                     If mintReportIndex > 200 And mintReportIndex < 300 Then
                         If mintReportIndex > 220 Then
                             Cursor.Current = Cursors.WaitCursor
-                            If AnyNodeMissingStatus(tvwSelected.Nodes("shares"), "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = BackEnd.DATABASE, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
+                            If AnyNodeMissingStatus(tvwSelected.Nodes("shares"), "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
                                 CollectSelectedShares2()
                             End If
                             LoadSharesFromDatabase(FL2Arr, StartupModule.GObj_DataHandler.DbName("Enumerator"), _selectedShares)
@@ -281,7 +281,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
             Dim DomainName As String
             ' Existing rows for this report ID are deleted first, so saving again replaces the
             ' folder list rather than adding to it.
-            ReportHelpers.DeleteTableRows("tblSharedFoldersList", strUserDB, "[ReportID] = " & ReportHelpers.Quotes(strID))
+            ReportHelpers.DeleteTableRows("tblSharedFoldersList", strUserDB, "[ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strID))
             Dim oConnection As System.Object
             oConnection = CreateObject("ADODB.Connection")
             If ReportHelpers.OpenConnection(oConnection, strUserDB) Then
@@ -314,7 +314,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                             ' between the leading "\\" and the next backslash, so "\\SRV01\Data"
                             ' gives "SRV01". Otherwise the entry is a whole server, stored without
                             ' leading backslashes and marked for share enumeration.
-                            If ReportHelpers.GetComputerNameFromUncPath(objReports.Rows(lngI).Cells(0).Value, strServerName) Then
+                            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(objReports.Rows(lngI).Cells(0).Value, strServerName) Then
                                 strServerName = Mid(objReports.Rows(lngI).Cells(0).Value, 3, InStr(3, objReports.Rows(lngI).Cells(0).Value, "\") - 3)
                             Else
                                 strServerName = objReports.Rows(lngI).Cells(0).Value
@@ -441,10 +441,10 @@ ErrorCatch:
                     Else
                         strComputerName = Mid(myNode.Text, 2)
                     End If
-                    If ADConnectionManager.BackEndDatabase = BackEnd.DATABASE Then
-                        rs1 = "Select * from tblStatus where [Src] = " & ReportHelpers.Quotes("\\" & strComputerName) & "  And [ReportName] = " & ReportHelpers.Quotes(strReportFullName)
-                    ElseIf (ADConnectionManager.BackEndDatabase = BackEnd.SQLSERVER_2005) Then
-                        rs1 = "Select * from [" & ADConnectionManager.GetSQLTablesName() & "BRtblStatus] where [Src] = " & ReportHelpers.Quotes("\\" & strComputerName) & "  And [ReportName] = " & ReportHelpers.Quotes(strReportFullName)
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                        rs1 = "Select * from tblStatus where [Src] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strComputerName) & "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportFullName)
+                    ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
+                        rs1 = "Select * from [" & ADConnectionManager.GetSQLTablesName() & "BRtblStatus] where [Src] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strComputerName) & "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportFullName)
                     End If
                     ' Stops at the first computer with no status row and returns True; an empty
                     ' node list returns False.
@@ -493,9 +493,9 @@ ErrorCatch:
                 Loop
                 ' The enumerator store is checked as a database file or as SQL Server tables,
                 ' depending on the back end.
-                If ADConnectionManager.BackEndDatabase = BackEnd.DATABASE Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-                ElseIf (ADConnectionManager.BackEndDatabase = BackEnd.SQLSERVER_2005) Then
+                ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                     StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
                 End If
             End If

@@ -26,7 +26,7 @@ Partial Public Class frmBRWizardForPermission
                     If InStr(strServer, "\") <> 0 Then
                         strServer = Mid(strServer, InStr(strServer, "\") + 1)
                     End If
-                    strSrcs = strSrcs & (ReportHelpers.Quotes("\\" & strServer)) & ","
+                    strSrcs = strSrcs & (NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServer)) & ","
                 Next
             End If
         End If
@@ -165,16 +165,16 @@ Partial Public Class frmBRWizardForPermission
         If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
             ' Without a filter the rows come back unordered. Only the filtered query sorts by
             ' account name.
-            If ReportHelpers.ISEmpty(strFilter) Then
-                strSQL = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] = " & ReportHelpers.Quotes("\\" & strServerName) ' added [Account Type] @ the time of filtering according to the running user definition
+            If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilter) Then
+                strSQL = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName) ' added [Account Type] @ the time of filtering according to the running user definition
             Else
-                strSQL = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] = " & ReportHelpers.Quotes("\\" & strServerName) & " And [Account Type] in (" & strFilter & ") order by [Account Name]"
+                strSQL = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName) & " And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
         ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
-            If ReportHelpers.ISEmpty(strFilter) Then
-                strSQL = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts] where [ServerName] = " & ReportHelpers.Quotes("\\" & strServerName)
+            If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilter) Then
+                strSQL = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
             Else
-                strSQL = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts] where [ServerName] = " & ReportHelpers.Quotes("\\" & strServerName) & " And [Account Type] in (" & strFilter & ") order by [Account Name]"
+                strSQL = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName) & " And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
         End If
 
@@ -340,7 +340,7 @@ Partial Public Class frmBRWizardForPermission
                         End If
                         ' The Access table has no "BR" segment, while the SQL Server table is
                         ' "<prefix>BRtblStatus". Hosts are matched with a leading "\\".
-                        strSQL = "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & strTableFolder & "tblStatus] where [Src] = " & ReportHelpers.Quotes("\\" & arrHstArr) & "  And [ReportName] = " & ReportHelpers.Quotes(strSID)
+                        strSQL = "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & strTableFolder & "tblStatus] where [Src] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & arrHstArr) & "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strSID)
                         ' A host with no status row makes the result True and is added once to
                         ' objShares. Duplicates are skipped.
                         If ReportHelpers.HasData(strSQL, strDbPath) = False Then
@@ -416,7 +416,7 @@ Partial Public Class frmBRWizardForPermission
         End If
         ' The trailing comma is dropped. When nothing is checked the filter stays empty and the
         ' account query runs unfiltered.
-        If ReportHelpers.ISEmpty(strFilter) = False Then
+        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilter) = False Then
             strFilter = Strings.Left(strFilter, Len(strFilter) - 1)
         End If
         UpdateRemoveButtonState()

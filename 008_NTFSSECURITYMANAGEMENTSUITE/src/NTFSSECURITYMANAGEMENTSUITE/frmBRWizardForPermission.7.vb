@@ -24,7 +24,7 @@ Partial Public Class frmBRWizardForPermission
         If Not DataAccessLayer.DatabaseHelper.ISEmpty(strServerList) Then
             strServerList = Strings.Left(strServerList, Len(strServerList) - 1)
         End If
-        If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = enmBackEndDatabase.MSAccess) Then
+        If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             If DataAccessLayer.DatabaseHelper.ISEmpty(strFilter) Then
                 AccountComputersList = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in ( " & strServerList & ")"
             Else
@@ -33,7 +33,7 @@ Partial Public Class frmBRWizardForPermission
                 ' BY.
                 AccountComputersList = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in (" & strServerList & ")  And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
-        ElseIf (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = enmBackEndDatabase.MSSQL) Then
+        ElseIf (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
             If DataAccessLayer.DatabaseHelper.ISEmpty(strFilter) Then
                 ' A "]" in the database name is doubled so the name stays inside its brackets in
                 ' the three-part table name.
@@ -49,7 +49,7 @@ Partial Public Class frmBRWizardForPermission
         ' than showing the previous result.
         objgrdview.DataSource = Nothing
 
-        If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = enmBackEndDatabase.MSAccess) Then
+        If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             If (DataAccessLayer.DatabaseHelper.OpenOLEDBConnection(dbConnection, strDBName)) Then
                 DAAccountComputersList = New OleDbDataAdapter(AccountComputersList, dbConnection)
                 dsServers = New DataSet
@@ -59,7 +59,7 @@ Partial Public Class frmBRWizardForPermission
 
             ' Close runs whether or not the open succeeded.
             DataAccessLayer.DatabaseHelper.CloseOLEDBConnection(dbConnection)
-        ElseIf (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = enmBackEndDatabase.MSSQL) Then
+        ElseIf (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
             ' No database is passed here; the query text names it through the three-part table
             ' name.
             If (DataAccessLayer.DatabaseHelper.OpenSQLConnection(sqlConn, "")) Then

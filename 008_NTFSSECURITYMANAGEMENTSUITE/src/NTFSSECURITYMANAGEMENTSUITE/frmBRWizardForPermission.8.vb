@@ -127,9 +127,9 @@ Partial Public Class frmBRWizardForPermission
         If ADConnectionManager.BackEndDatabase = LocalSystem Then
             ' Server names are stored with a leading "\\", so server "FS01" matches the value
             ' "\\FS01".
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & ReportHelpers.Quotes("\\" & strServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
         ElseIf ADConnectionManager.BackEndDatabase = SingleSQL Then
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & ADConnectionManager.GetSQLTablesName() & strDBName & "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = " & ReportHelpers.Quotes("\\" & strServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & ADConnectionManager.GetSQLTablesName() & strDBName & "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
         End If
 
         If ADConnectionManager.BackEndDatabase = LocalSystem Then
@@ -215,9 +215,9 @@ Partial Public Class frmBRWizardForPermission
 
         dbConn = Nothing : RS = Nothing
         If ADConnectionManager.BackEndDatabase = LocalSystem Then
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & ReportHelpers.Quotes("\\" & ServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
         ElseIf ADConnectionManager.BackEndDatabase = SingleSQL Then
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts] where [ServerName]= " & ReportHelpers.Quotes("\\" & ServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
         End If
 
         If ADConnectionManager.BackEndDatabase = LocalSystem Then

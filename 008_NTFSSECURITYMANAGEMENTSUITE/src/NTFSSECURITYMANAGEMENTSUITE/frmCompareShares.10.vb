@@ -48,7 +48,7 @@ Partial Public Class frmCompareShares
                     If InStr(strServerName, "\") <> 0 Then
                         strServerName = Mid(strServerName, InStr(strServerName, "\") + 1)
                     End If
-                    strServerList = strServerList & ReportHelpers.Quotes("\\" & strServerName) & ","
+                    strServerList = strServerList & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName) & ","
                 Next
             End If
             ' An empty or Nothing server list opens no database and leaves colSharedFoldersInfo as
@@ -199,9 +199,9 @@ Partial Public Class frmCompareShares
         If _currentNode.Tag = "ScanShares" And _
                  _currentNode.FirstNode.Tag = "#FOLDER#" Then
             If _currentNode.Nodes.ContainsKey("#FOLDER#") = True Then _currentNode.Nodes("#FOLDER#").Remove()
-            If ReportHelpers.GetComputerNameFromUncPath(strDomainName, strComputerName) = True Then
-                If ReportHelpers.GetComputerDomainName(strComputerName, _
-                                           Nothing, Nothing, True, Me.Handle.ToInt32(), strServerDomainName, strUserName, objOwner) = True AndAlso Not ReportHelpers.ISEmpty(strServerDomainName) Then
+            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strDomainName, strComputerName) = True Then
+                If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strComputerName, _
+                                           Nothing, Nothing, True, Me.Handle.ToInt32(), strServerDomainName, strUserName, objOwner) = True AndAlso Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strServerDomainName) Then
                     _currentFolderName = _currentNode.Text
                     ShowEnumerationDialog()
                     Application.DoEvents()

@@ -88,7 +88,7 @@ Partial Public Class frmCompareShares
                 'find the reporttype given 
                 strReportType = strReportInstanceName
                 'Remove the deferred portion
-                cConn.Execute("Delete from tblSchedules where [STab] = " & ReportHelpers.Quotes(strReportType), , CShort(128))
+                cConn.Execute("Delete from tblSchedules where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportType), , CShort(128))
 
                 ReportHelpers.SetReportHostInputOption(strReportType, Nothing, True, iOption, strScanProfileName, lResultant)
 
@@ -160,7 +160,7 @@ ERR_Handler:
 
         For i = 0 To pobjNodeObject.Nodes.Count - 1
             If pobjNodeObject.Nodes(i).text = "Domains-Trust" Then
-                MsgBox("A Scan Profile cannot be applied to " & ReportHelpers.Quotes(pobjNodeObject.Nodes(i).Text) & " report.", MsgBoxStyle.Information, GStr_MsgCap)
+                MsgBox("A Scan Profile cannot be applied to " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(pobjNodeObject.Nodes(i).Text) & " report.", MsgBoxStyle.Information, GStr_MsgCap)
                 blRet = False
             End If
         Next

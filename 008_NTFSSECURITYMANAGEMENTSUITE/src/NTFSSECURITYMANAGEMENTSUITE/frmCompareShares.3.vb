@@ -201,7 +201,7 @@ Partial Public Class frmCompareShares
         If blnOk = True Then
             ' Old rows for this domain are deleted first, so a rerun replaces the list instead of
             ' adding duplicates. This runs even if the recordset failed to open.
-            adocn.Execute("Delete from [" & GetSQLTablesName() & strtime & "tblDomainSummaryHostsList] where [Domain Name] = " & ReportHelpers.Quotes(DomainName), , &H80S)
+            adocn.Execute("Delete from [" & GetSQLTablesName() & strtime & "tblDomainSummaryHostsList] where [Domain Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(DomainName), , &H80S)
 
             If blnOk1 = True Then
                 ' This drains coll, so the caller's collection is empty afterwards.

@@ -49,7 +49,7 @@ Partial Public Class frmCompareShares
                         ' Old rows for this tab are removed first, so a rerun replaces them rather
                         ' than adding duplicates. 128 is ADO's adExecuteNoRecords, so no recordset
                         ' is built for the delete.
-                        tempDb.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & tableResName & "tblSchedules] where [STab] = " & NtfsSecurityReports.ReportHelpers.Quotes(subCategoryName), , 128S)
+                        tempDb.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & tableResName & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(subCategoryName), , 128S)
                     End If
                     Dim noOption As String = Nothing
                     Dim TVSelected As Boolean = True
@@ -88,7 +88,7 @@ Partial Public Class frmCompareShares
 
                                 ' Skips empty names and the placeholder node, compared
                                 ' case-insensitively.
-                                If (Not NtfsSecurityReports.ReportHelpers.ISEmpty(cTVMember)) And Not (cTVMember.ToLower = "No Servers/Workstations found".ToLower) Then
+                                If (Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(cTVMember)) And Not (cTVMember.ToLower = "No Servers/Workstations found".ToLower) Then
                                     tempRecordSet.AddNew()
                                     ' True writes Host Input Option and takes RLevel from the tab
                                     ' name. False writes the fixed RLevel "Reports" and Option
@@ -169,7 +169,7 @@ Partial Public Class frmCompareShares
                     Dim host As String = Nothing
                     subCategoryName = cTV.Nodes(nodeIndex).Name
                     ' Runs for every tab, unlike the domain version.
-                    tempDb.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & tableResName & "tblSchedules] where [STab] = " & NtfsSecurityReports.ReportHelpers.Quotes(subCategoryName), , 128S)
+                    tempDb.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & tableResName & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(subCategoryName), , 128S)
 
                     NtfsSecurityReports.ReportHelpers.SaveReportHostInputOption(subCategoryName, host, True, inputOption, reportType, reportSubType)
 
@@ -195,7 +195,7 @@ Partial Public Class frmCompareShares
                             cTVMember = sTV.Nodes(cTVindex).Name
                             cTVMember1 = Mid(cTVMember, InStr(cTVMember, "\") + 1)
                             ' Tested on the full node name, which is also what gets stored.
-                            If (Not NtfsSecurityReports.ReportHelpers.ISEmpty(cTVMember)) And Not (cTVMember.ToLower = "No Servers/Workstations found".ToLower) Then
+                            If (Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(cTVMember)) And Not (cTVMember.ToLower = "No Servers/Workstations found".ToLower) Then
                                 tempRecordSet.AddNew()
                                 If AddOnNoHost = True Then
                                     tempRecordSet("Src Name") = cTVMember

@@ -118,9 +118,9 @@ Partial Public Class frmCompareShares
             End If
 
             '---Populate Share from UNC---
-            If ReportHelpers.GetComputerNameFromUncPath(szPathToBeProcessed, pszServerName) = True Then
-                If ReportHelpers.GetComputerDomainName(pszServerName, Nothing, Nothing, True, Me.Handle.ToInt32, pszRetDomainName, pszRetServerName, objObject) = True Then
-                    If ReportHelpers.ISEmpty(pszRetDomainName) = False Then
+            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(szPathToBeProcessed, pszServerName) = True Then
+                If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(pszServerName, Nothing, Nothing, True, Me.Handle.ToInt32, pszRetDomainName, pszRetServerName, objObject) = True Then
+                    If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(pszRetDomainName) = False Then
                         _currentFolderName = _currentNode.Text
                         Call ShowEnumerationDialog()
                         Application.DoEvents()

@@ -53,7 +53,7 @@ Partial Public Class frmCompareShares
                     ' rather than add to them. The delete runs even when the recordset then fails
                     ' to open, which leaves the report with no hosts. Option 128 is ADO's
                     ' adExecuteNoRecords, so no recordset is built for the delete.
-                    objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableRes & "tblHostsListForObjectEnum] where [Report Name] = " & ReportHelpers.Quotes(strReportName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strEnumObjectType), , CShort(128))
+                    objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableRes & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjectType), , CShort(128))
                     If ADConnectionManager.BackEndDatabase = 0 Then
                         objRs = CreateObject("ADODB.Recordset")
                         ' The 1=2 filter returns no rows; the empty recordset serves only for
@@ -122,7 +122,7 @@ Partial Public Class frmCompareShares
             If blnConnected Then
                 For intReport = 0 To objReportTree.Nodes.Count - 1
                     strReportName = objReportTree.Nodes(intReport).name
-                    objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableRes & "tblHostsListForObjectEnum] where [Report Name] = " & ReportHelpers.Quotes(strReportName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strEnumObjectType), , CShort(128))
+                    objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableRes & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjectType), , CShort(128))
                     If ADConnectionManager.BackEndDatabase = 0 Then
                         objRs = CreateObject("ADODB.Recordset")
                         blnRsOpened = ReportHelpers.OpenRecordSet(objRs, "Select * from tblHostsListForObjectEnum where 1=2", objConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
@@ -244,9 +244,9 @@ L1:
                 ' Search reports' rows are keyed by TaskName (TempReportName) rather than Report
                 ' Name. The delete here and the TaskName column set below must use the same key.
                 If Not gobjReportInfo.IsSearchReport Then
-                    objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableRes & "tblHostsListForObjectEnum] where [Report Name] = " & ReportHelpers.Quotes(strReportName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strEnumObjectType), , CShort(128))
+                    objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableRes & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjectType), , CShort(128))
                 Else
-                    objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableRes & "tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strEnumObjectType), , CShort(128))
+                    objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableRes & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjectType), , CShort(128))
                 End If
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     objRs = CreateObject("ADODB.Recordset")

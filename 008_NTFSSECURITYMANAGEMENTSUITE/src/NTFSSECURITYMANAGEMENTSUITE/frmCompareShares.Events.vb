@@ -120,7 +120,7 @@ Partial Public Class frmCompareShares
                                 ' The profile type must resolve first. On failure the dialog stays
                                 ' open and nothing is applied.
                                 If Not ReportHelpers.GetScanProfileType(profileName, profileType) Then
-                                    MsgBox("Unable to retrive profile type for " & ReportHelpers.Quotes(profileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, mVariables.GStr_MsgCap)
+                                    MsgBox("Unable to retrive profile type for " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(profileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, mVariables.GStr_MsgCap)
                                     Exit Sub
                                 End If
                                 ' Only the Active Directory and SQL Server back ends apply a
@@ -145,7 +145,7 @@ Partial Public Class frmCompareShares
                                 If VB6.GetItemData(Me.cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1 Then
                                     profileName = VB6.GetItemString(Me.cboScanProfiles, cboScanProfiles.SelectedIndex)
                                     If Not ReportHelpers.GetScanProfileType(profileName, profileType) Then
-                                        MsgBox("Unable to retrive profile type for " & ReportHelpers.Quotes(profileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, mVariables.GStr_MsgCap)
+                                        MsgBox("Unable to retrive profile type for " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(profileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, mVariables.GStr_MsgCap)
                                         Exit Sub
                                     End If
                                     If ADConnectionManager.BackEndDatabase = mVariables.BackEndDatabase.ActiveDirectory Then
@@ -169,7 +169,7 @@ Partial Public Class frmCompareShares
                                 If VB6.GetItemData(Me.cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1 Then
                                     profileName = VB6.GetItemString(Me.cboScanProfiles, cboScanProfiles.SelectedIndex)
                                     If Not ReportHelpers.GetScanProfileType(profileName, profileType) Then
-                                        MsgBox("Unable to retrive profile type for " & ReportHelpers.Quotes(profileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, mVariables.GStr_MsgCap)
+                                        MsgBox("Unable to retrive profile type for " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(profileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, mVariables.GStr_MsgCap)
                                         Exit Sub
                                     End If
                                     ' Hosts are keyed as "D" & domain & "\" & computer, so domain
@@ -231,7 +231,7 @@ Partial Public Class frmCompareShares
                                 If VB6.GetItemData(Me.cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1 Then
                                     profileName = VB6.GetItemString(Me.cboScanProfiles, cboScanProfiles.SelectedIndex)
                                     If Not ReportHelpers.GetScanProfileType(profileName, profileType) Then
-                                        MsgBox("Unable to retrive profile type for " & ReportHelpers.Quotes(profileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, mVariables.GStr_MsgCap)
+                                        MsgBox("Unable to retrive profile type for " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(profileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, mVariables.GStr_MsgCap)
                                         Exit Sub
                                     End If
                                     hostNames = New List(Of String)

@@ -23,7 +23,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
             lCheckKerberos = False
             Try
                 ' Nothing is saved or started unless the back end is already SQL Server.
-                If ADConnectionManager.BackEndDatabase = BackEndDatabases.SQLServer Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     lServer = OwnerTextBox.Text.Trim
                     lUsername = PrincipalComboBox.Text.Trim
                     ' All three values are trimmed, so leading or trailing spaces in the text
@@ -48,7 +48,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                     ADConnectionManager.SQLServerName = lServer
                     ADConnectionManager.SQLServerUserName = lUsername
                     ADConnectionManager.SQLServerUserPassword = ProfileManagment.GetPasswordForProfile(lUsername)
-                    ADConnectionManager.BackEndDatabase = BackEndDatabases.SQLServer
+                    ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
                     ' The "SQLDB" process is started on the shared status updater, with this form
                     ' as owner.
                     statusupdater.StartProcess(Me, "SQLDB", Nothing)
@@ -89,7 +89,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                 lDt.Columns.Add(lCol1)
                 lDt.Columns.Add(lCol2)
                 lDt.Columns.Add(lCol3)
-                If ADConnectionManager.BackEndDatabase = BackEndDatabases.SQLServer Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     lMyDBName = ADConnectionManager.GetSQLDBName
                     lFSFileName = mGlob.CurrentPath("SavedShareProfile.dat", True)
                     ' The target table is emptied before the source file is even opened, so if the
@@ -172,7 +172,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                 lDt.Columns.Add(lCol5)
                 lDt.Columns.Add(lCol6)
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabases.SQLServer Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     lMyDBName = ADConnectionManager.GetSQLDBName
                     ' This reads the same file as CopyUserSavedProfiles. The two methods differ
                     ' only in the table they read and the SQL table they replace.
@@ -257,7 +257,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                 lDt.Columns.Add(lCol8)
                 lDt.Columns.Add(lCol9)
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabases.SQLServer Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     lMyDBName = ADConnectionManager.GetSQLDBName
                     lFSFileName = mGlob.CurrentPath("SavedUserProfile.dat", True)
                     DataAccessLayer.DatabaseHelper.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "SCPRUSERtblUserSavedProfiles]", lMyDBName, "")

@@ -677,7 +677,7 @@ Public Class frmConfigureServers
             For Each reportEntry As KeyValuePair(Of String, String) In DReportName
                 reportTab = reportEntry.Value
                 ' 128 is the ADO adExecuteNoRecords option: the delete returns no recordset.
-                connection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & tablePrefix & "tblSchedules] where [STab] = " & ReportHelpers.Quotes(reportTab), , CShort(128))
+                connection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & tablePrefix & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(reportTab), , CShort(128))
                 ReportHelpers.SaveReportHostInputOption(reportTab, Nothing, True, hostInputOption, domainName, computerType)
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     recordset = CreateObject("ADODB.Recordset")
@@ -695,7 +695,7 @@ Public Class frmConfigureServers
                         hostName = Mid(hostKey, InStr(hostKey, "\") + 1)
                         ' Skips nodes with an empty key and the "No Servers/Workstations found"
                         ' placeholder; the text match ignores case.
-                        If Not ReportHelpers.ISEmpty(hostKey) And Not (hostKey.ToLower() = "No Servers/Workstations found".ToLower()) Then
+                        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(hostKey) And Not (hostKey.ToLower() = "No Servers/Workstations found".ToLower()) Then
                             recordset.AddNew()
                             recordset("Src Name") = hostKey
                             recordset("RLevel") = "Reports"
@@ -756,7 +756,7 @@ Public Class frmConfigureServers
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
             If ADConnectionManager.BackEndDatabase = 0 Then
                 connection = CreateObject("ADODB.Connection")
-                sql = "Select * from tblSchedules where [STab] = " & ReportHelpers.Quotes(reportTab)
+                sql = "Select * from tblSchedules where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(reportTab)
                 connected = ReportHelpers.OpenConnection(connection, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"))
                 If connected Then
                     recordset = CreateObject("ADODB.Recordset")
@@ -764,7 +764,7 @@ Public Class frmConfigureServers
                 End If
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                 connected = ReportHelpers.OpenDBConnectionEx(connection, StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
-                sql = "Select * from [" & ADConnectionManager.GetSQLTablesName() & StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo") & "tblSchedules] where [STab] = " & ReportHelpers.Quotes(reportTab)
+                sql = "Select * from [" & ADConnectionManager.GetSQLTablesName() & StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo") & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(reportTab)
                 If connected Then
                     recordsetOpened = mGlob.OpenRecordsetEx(connection, recordset, sql)
                 End If

@@ -19,8 +19,8 @@ Partial Public Class FrmCopyPermissionsWizard
         blnHideIdenticalPermissions = False
         ' Either a report ID or a task name is enough. With both empty, nothing is read and the
         ' option stays False.
-        If Not ReportHelpers.ISEmpty(strReportID) Or Not ReportHelpers.ISEmpty(strTaskName) Then
-            If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strReportID) Or Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strTaskName) Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 cnSecurityManagerDB = CreateObject("ADODB.Connection")
                 blnSuccess = ReportHelpers.OpenConnection(cnSecurityManagerDB, strDBFullPath)
                 ' Access tables have no resource prefix. strResName is passed ByVal, so clearing
@@ -32,16 +32,16 @@ Partial Public Class FrmCopyPermissionsWizard
             If blnSuccess Then
                 strWhere = Nothing
                 strSQLString = "SELECT * FROM [" & strResName & "tblFolderPermReportLevelOptions] "
-                If Not ReportHelpers.ISEmpty(strReportID) Then strWhere = "WHERE [ReportID] = " & ReportHelpers.Quotes(strReportID)
-                If Not ReportHelpers.ISEmpty(strTaskName) Then
-                    If Not ReportHelpers.ISEmpty(strWhere) Then
-                        strWhere = strWhere & " AND [TaskName] = " & ReportHelpers.Quotes(strTaskName)
+                If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strReportID) Then strWhere = "WHERE [ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID)
+                If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strTaskName) Then
+                    If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strWhere) Then
+                        strWhere = strWhere & " AND [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName)
                     Else
-                        strWhere = " WHERE [TaskName] = " & ReportHelpers.Quotes(strTaskName)
+                        strWhere = " WHERE [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName)
                     End If
                 End If
                 strSQLString = strSQLString & strWhere
-                If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     adoReportOptions = CreateObject("ADODB.Recordset")
                     blnResult = ReportHelpers.OpenRecordSet(adoReportOptions, strSQLString, cnSecurityManagerDB, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
                 Else
@@ -53,13 +53,13 @@ Partial Public Class FrmCopyPermissionsWizard
                         ' option on.
                         blnHideIdenticalPermissions = IIf(adoReportOptions("Hide Identical Permissions").Value = "Y", True, False)
                     End If
-                    If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(adoReportOptions, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(adoReportOptions)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(cnSecurityManagerDB)
                 Else
                     ReportHelpers.CloseDBConnectionEx(cnSecurityManagerDB)
@@ -70,14 +70,14 @@ Partial Public Class FrmCopyPermissionsWizard
 ' failure left open is closed here.
 L0:
         If Not adoReportOptions Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseRecordset(adoReportOptions, True)
             Else
                 ReportHelpers.CloseRecordsetEx(adoReportOptions)
             End If
         End If
         If Not cnSecurityManagerDB Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(cnSecurityManagerDB)
             Else
                 ReportHelpers.CloseDBConnectionEx(cnSecurityManagerDB)
@@ -199,23 +199,23 @@ L1:
         If grdCheckedItems.Rows.Count = 1 Then
             Exit Sub
         End If
-        If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             cnShareTree = CreateObject("ADODB.Connection")
             ' Rows for this task are removed before anything is written, so the table then holds
             ' only what the loop below adds.
-            ReportHelpers.DeleteTableRows("tblCopyShareIndex", strDbName, "[TaskName] = " & ReportHelpers.Quotes(strReportName))
+            ReportHelpers.DeleteTableRows("tblCopyShareIndex", strDbName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName))
             blnOpen = ReportHelpers.OpenConnection(cnShareTree, strDbName)
-        ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.SQLServer Then
-            ReportHelpers.ZapSQLTable("[" & strResName & "tblCopyShareIndex]", strDbName, "[TaskName] = " & ReportHelpers.Quotes(strReportName))
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+            ReportHelpers.ZapSQLTable("[" & strResName & "tblCopyShareIndex]", strDbName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName))
             blnOpen = ReportHelpers.OpenDBConnectionEx(cnShareTree, strDbName)
         End If
         If blnOpen Then
-            If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 adoEveryOneIndex = CreateObject("ADODB.Recordset")
                 ' The condition 1=2 returns no rows. This opens an empty, updatable recordset that
                 ' is used only to append.
                 blnResult = ReportHelpers.OpenRecordSet(adoEveryOneIndex, "Select * from [tblCopyShareIndex] where 1=2", cnShareTree, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-            ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnResult = mGlob.OpenRecordsetEx(cnShareTree, adoEveryOneIndex, "Select * from [" & strResName & "tblCopyShareIndex] where 1=2")
             End If
             If blnResult Then
@@ -237,13 +237,13 @@ L1:
                         End If
                     End If
                 Next
-                If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(adoEveryOneIndex, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(adoEveryOneIndex)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(cnShareTree)
             Else
                 ReportHelpers.CloseDBConnectionEx(cnShareTree)
@@ -272,19 +272,19 @@ L1:
         If grdCheckedItems.Count = 0 Then
             Exit Sub
         End If
-        If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             cnShareTree = CreateObject("ADODB.Connection")
-            ReportHelpers.DeleteTableRows("tblCopyAccountIndex", strDbName, "[TaskName] = " & ReportHelpers.Quotes(strReportName))
+            ReportHelpers.DeleteTableRows("tblCopyAccountIndex", strDbName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName))
             blnOpen = ReportHelpers.OpenConnection(cnShareTree, strDbName)
-        ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.SQLServer Then
-            ReportHelpers.ZapSQLTable("[" & strResName & "tblCopyAccountIndex]", strDbName, "[TaskName] = " & ReportHelpers.Quotes(strReportName))
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+            ReportHelpers.ZapSQLTable("[" & strResName & "tblCopyAccountIndex]", strDbName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName))
             blnOpen = ReportHelpers.OpenDBConnectionEx(cnShareTree, strDbName)
         End If
         If blnOpen Then
-            If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 adoEveryOneIndex = CreateObject("ADODB.Recordset")
                 blnResult = ReportHelpers.OpenRecordSet(adoEveryOneIndex, "Select * from [tblCopyAccountIndex] where 1=2", cnShareTree, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-            ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnResult = mGlob.OpenRecordsetEx(cnShareTree, adoEveryOneIndex, "Select * from [" & strResName & "tblCopyAccountIndex] where 1=2")
             End If
             If blnResult Then
@@ -300,13 +300,13 @@ L1:
                     adoEveryOneIndex.Update()
                 Next
 
-                If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(adoEveryOneIndex, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(adoEveryOneIndex)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(cnShareTree)
             Else
                 ReportHelpers.CloseDBConnectionEx(cnShareTree)
@@ -342,10 +342,10 @@ L1:
         blnResult = False
 
         strSavedSearchResName = String.Empty
-        If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             cnSecurityManagerDB = CreateObject("ADODB.Connection")
             blnSuccess = ReportHelpers.OpenConnection(cnSecurityManagerDB, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
-        ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.SQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             blnSuccess = ReportHelpers.OpenDBConnectionEx(cnSecurityManagerDB, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             ' Only SQL Server table names carry a resource prefix.
             strSavedSearchResName = StartupModule.GObj_DataHandler.GetTableResName("Permission Manager")
@@ -353,14 +353,14 @@ L1:
         Dim enumdata As New NTFSAuditorManager.Enumerator()
 
         If blnSuccess Then
-            If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 adoReportEnum = CreateObject("ADODB.Recordset")
                 ' 3 is adUseClient. A client-side cursor gives a valid RecordCount, which sizes
                 ' strServers below. The SQL Server path asks for the same location.
                 adoReportEnum.CursorLocation = 3
-                blnResult = ReportHelpers.OpenRecordSet(adoReportEnum, "Select * from [tblCopyHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strReportName) & " And [Enum Object Type] = " & ReportHelpers.Quotes("Reports-Enumeration-Shares"), cnSecurityManagerDB, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.SQLServer Then
-                blnResult = mGlob.OpenRecordsetExWithLocation(cnSecurityManagerDB, adoReportEnum, "Select * from [" & strSavedSearchResName & "tblCopyHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strReportName) & " And [Enum Object Type] = " & ReportHelpers.Quotes("Reports-Enumeration-Shares"), mGlob.CursorLocationEnum.adUseClient)
+                blnResult = ReportHelpers.OpenRecordSet(adoReportEnum, "Select * from [tblCopyHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " And [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("Reports-Enumeration-Shares"), cnSecurityManagerDB, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+                blnResult = mGlob.OpenRecordsetExWithLocation(cnSecurityManagerDB, adoReportEnum, "Select * from [" & strSavedSearchResName & "tblCopyHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " And [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("Reports-Enumeration-Shares"), mGlob.CursorLocationEnum.adUseClient)
             End If
 
             If blnResult Then
@@ -371,9 +371,9 @@ L1:
                     StartupModule.GObj_DataHandler.GStr_Resource = "Reports"
                     StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
                     enumdata.GObj_DataHandler = StartupModule.GObj_DataHandler
-                    If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-                    ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.SQLServer Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
                     End If
                     ' Sized from RecordCount, which relies on the client-side cursor.
@@ -402,13 +402,13 @@ L1:
                     list.Add(uinfo)
                     adoReportEnum.MoveNext()
                 Loop
-                If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(adoReportEnum, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(adoReportEnum)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(cnSecurityManagerDB)
             Else
                 ReportHelpers.CloseDBConnectionEx(cnSecurityManagerDB)

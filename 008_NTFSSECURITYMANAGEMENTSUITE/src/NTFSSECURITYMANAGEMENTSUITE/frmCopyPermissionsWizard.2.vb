@@ -374,9 +374,9 @@ Partial Public Class FrmCopyPermissionsWizard
         ' This block runs only when GB_FullVersion is False. The lookup below runs in every
         ' edition and writes Mydomain and myOU again.
         If Not GB_FullVersion Then
-            If ReportHelpers.GetComputerNameFromUncPath(McomputeSource, ComputerName) Then
-                If ReportHelpers.GetComputerDomainName(ComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, Mydomain, myOU, objAttributes) Then
-                    If ReportHelpers.ISEmpty(Mydomain) Then
+            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(McomputeSource, ComputerName) Then
+                If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(ComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, Mydomain, myOU, objAttributes) Then
+                    If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Mydomain) Then
                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, gStr_MsgCap)
                         Exit Sub
                     End If
@@ -395,9 +395,9 @@ Partial Public Class FrmCopyPermissionsWizard
         End If
 
         'to resolve the computer name also
-        If ReportHelpers.GetComputerNameFromUncPath(McomputeSource, ComputerName) Then
-            If ReportHelpers.GetComputerDomainName(ComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, Mydomain, myOU, objAttributes) Then
-                If ReportHelpers.ISEmpty(Mydomain) Then
+        If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(McomputeSource, ComputerName) Then
+            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(ComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, Mydomain, myOU, objAttributes) Then
+                If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Mydomain) Then
                     MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, gStr_MsgCap)
                     Exit Sub
                 End If
@@ -414,7 +414,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
         ' The D-prefixed tag is built only when both domain and OU are non-empty. For example,
         ' domain "CORP" and OU "Sales" give "DCORP\Sales".
-        If Not ReportHelpers.ISEmpty(Mydomain) And Not ReportHelpers.ISEmpty(myOU) Then
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Mydomain) And Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(myOU) Then
             strMyDC = ""
             strMyDC = "D" & Mydomain & "\" & myOU
             ' The path must exist either as a folder or as a file. And does not short-circuit, so
@@ -483,9 +483,9 @@ FuncError:
 
         ' The same edition-gated lookup as for the source path, applied to the target.
         If Not GB_FullVersion Then
-            If ReportHelpers.GetComputerNameFromUncPath(McomputeTarget, ComputerName) Then
-                If ReportHelpers.GetComputerDomainName(ComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, Mydomain, myOU, objAttributes) Then
-                    If ReportHelpers.ISEmpty(Mydomain) Then
+            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(McomputeTarget, ComputerName) Then
+                If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(ComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, Mydomain, myOU, objAttributes) Then
+                    If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Mydomain) Then
                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, gStr_MsgCap)
                         Exit Sub
                     End If
@@ -502,9 +502,9 @@ FuncError:
         End If
 
         'to resolve the computer name also
-        If ReportHelpers.GetComputerNameFromUncPath(McomputeTarget, ComputerName) Then
-            If ReportHelpers.GetComputerDomainName(ComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, Mydomain, myOU, objAttributes) Then
-                If ReportHelpers.ISEmpty(Mydomain) Then
+        If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(McomputeTarget, ComputerName) Then
+            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(ComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, Mydomain, myOU, objAttributes) Then
+                If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Mydomain) Then
                     MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, gStr_MsgCap)
                     Exit Sub
                 End If
@@ -520,7 +520,7 @@ FuncError:
         End If
 
         ' The tag format is the same as for source rows: "D" & domain & "\" & OU.
-        If Not ReportHelpers.ISEmpty(Mydomain) And Not ReportHelpers.ISEmpty(myOU) Then
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Mydomain) And Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(myOU) Then
             strMyDC = ""
             strMyDC = "D" & Mydomain & "\" & myOU
             If Not (Directory.Exists(McomputeTarget)) And Not (File.Exists(McomputeTarget)) Then

@@ -46,11 +46,11 @@ Partial Public Class FrmCopyPermissionsWizard
                             ' Without the full version the domain lookup below runs here as well.
                             ' A failure at either place moves on to the next share.
                             If Not GB_FullVersion Then
-                                If ReportHelpers.GetComputerNameFromUncPath(strSharePath, StrComputerName) = True Then
+                                If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strSharePath, StrComputerName) = True Then
                                     If oCheckedComputer.Contains(StrComputerName) Then
                                     Else
-                                        If ReportHelpers.GetComputerDomainName(StrComputerName, Nothing, Nothing, True, Handle.ToInt32, strDomainName, StrComputerTAG, ObjRecordset) = True Then
-                                            If Not ReportHelpers.ISEmpty(strDomainName) Then
+                                        If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(StrComputerName, Nothing, Nothing, True, Handle.ToInt32, strDomainName, StrComputerTAG, ObjRecordset) = True Then
+                                            If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomainName) Then
                                             Else
                                                 ' An empty domain name does not record the computer
                                                 ' in oCheckedComputer, so every further share on
@@ -85,11 +85,11 @@ Partial Public Class FrmCopyPermissionsWizard
                             End If
 
 
-                            If ReportHelpers.GetComputerNameFromUncPath(strSharePath, StrComputerName) = True Then
+                            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strSharePath, StrComputerName) = True Then
                                 If oCheckedComputer.Contains(StrComputerName) Then
                                 Else
-                                    If ReportHelpers.GetComputerDomainName(StrComputerName, Nothing, Nothing, True, Handle.ToInt32, strDomainName, StrComputerTAG, ObjRecordset) = True Then
-                                        If Not ReportHelpers.ISEmpty(strDomainName) Then
+                                    If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(StrComputerName, Nothing, Nothing, True, Handle.ToInt32, strDomainName, StrComputerTAG, ObjRecordset) = True Then
+                                        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomainName) Then
                                         Else
                                             MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, GStr_MsgCap)
                                             GetActiveProfileCombo(_profileComboBox)
@@ -195,13 +195,13 @@ Partial Public Class FrmCopyPermissionsWizard
                 ' replace the stored host list rather than append to it. An empty colHostList
                 ' therefore clears the list. The option value 128 is ADO's adExecuteNoRecords,
                 ' since the delete returns no rows.
-                ObjConnection.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strTaskName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strListItems), , CShort(128))
+                ObjConnection.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strListItems), , CShort(128))
                 ObjRecordset = CreateObject("ADODB.Recordset")
                 ' The filter 1=2 matches no rows, so the recordset opens empty and only supplies
                 ' the column layout that AddNew needs.
                 GBooleanIsAdded = ReportHelpers.OpenRecordSet(ObjRecordset, "Select * from tblGrantHostsListForObjectEnum where 1=2", ObjConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
             ElseIf ADConnectionManager.BackEndDatabase = DataBase.SingleSQLDB Then
-                ObjConnection.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strTaskName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strListItems), , CShort(128))
+                ObjConnection.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strListItems), , CShort(128))
                 GBooleanIsAdded = mGlob.OpenRecordsetEx(ObjConnection, ObjRecordset, "Select * from [PermissionManagertblGrantHostsListForObjectEnum] where 1=2")
             End If
             If GBooleanIsAdded = True Then

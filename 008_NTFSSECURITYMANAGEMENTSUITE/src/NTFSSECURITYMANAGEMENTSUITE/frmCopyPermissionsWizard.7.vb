@@ -151,21 +151,21 @@ Partial Public Class FrmCopyPermissionsWizard
 
         Try
             'open db connection
-            If ADConnectionManager.BackEndDatabase = BackEndType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' Old rules for this task name are deleted before the connection is opened. If
                 ' opening the connection then fails, the task keeps no rules row at all. If it
                 ' succeeds, re-saving the same name leaves one row, not duplicates.
-                ReportHelpers.DeleteTableRows("tblCopySelectedApplyRules", StartupModule.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName)) 'delete previous task
+                ReportHelpers.DeleteTableRows("tblCopySelectedApplyRules", StartupModule.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName)) 'delete previous task
                 PMConnection = CreateObject("ADODB.Connection")
                 blnSuccess = ReportHelpers.OpenConnection(PMConnection, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
             Else
-                ReportHelpers.ZapSQLTable("[PermissionManagertblCopySelectedApplyRules]", StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName)) 'delete previous task
+                ReportHelpers.ZapSQLTable("[PermissionManagertblCopySelectedApplyRules]", StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName)) 'delete previous task
                 blnSuccess = ReportHelpers.OpenDBConnectionEx(PMConnection, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
 
             If blnSuccess = True Then
                 'open recordset object
-                If ADConnectionManager.BackEndDatabase = BackEndType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     PMRecordset = CreateObject("ADODB.Recordset")
                     ' The filter "where 1=2" matches no rows. It opens an empty, updatable
                     ' recordset that only supplies the table's columns for AddNew.
@@ -209,7 +209,7 @@ Partial Public Class FrmCopyPermissionsWizard
                     End If
 
                     'close recordset
-                    If ADConnectionManager.BackEndDatabase = BackEndType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(PMRecordset, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(PMRecordset)
@@ -217,7 +217,7 @@ Partial Public Class FrmCopyPermissionsWizard
                 End If
 
                 'close connection
-                If ADConnectionManager.BackEndDatabase = BackEndType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(PMConnection)
                 Else
                     ReportHelpers.CloseDBConnectionEx(PMConnection)
@@ -264,16 +264,16 @@ Partial Public Class FrmCopyPermissionsWizard
 
             ' IIf evaluates both branches, so DbName and SingleSQLDbName are both called on every
             ' save. Only the one matching the backend is passed on.
-            SaveSourceFoldersList(SourceGrid, REPORT_ID, strTaskName, CollectedShares, IIf(ADConnectionManager.BackEndDatabase = BackEndType.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"))
-            SaveTargetFoldersList(TargetGrid, REPORT_ID, strTaskName, CollectedShares, IIf(ADConnectionManager.BackEndDatabase = BackEndType.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"))
+            SaveSourceFoldersList(SourceGrid, REPORT_ID, strTaskName, CollectedShares, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"))
+            SaveTargetFoldersList(TargetGrid, REPORT_ID, strTaskName, CollectedShares, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"))
 
-            SaveShareIndex(SourceGrid, REPORT_ID, strTaskName, CollectedShares, IIf(ADConnectionManager.BackEndDatabase = BackEndType.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"))
+            SaveShareIndex(SourceGrid, REPORT_ID, strTaskName, CollectedShares, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"))
 
-            SaveAccountIndex(FoldersListView.CheckedIndices, REPORT_ID, strTaskName, CollectedShares, IIf(ADConnectionManager.BackEndDatabase = BackEndType.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"))
+            SaveAccountIndex(FoldersListView.CheckedIndices, REPORT_ID, strTaskName, CollectedShares, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"))
 
-            SaveSelectedAccounts(FoldersListView, _flagsListView, _accountListView2, strTaskName, REPORT_ID, CollectedShares, IIf(ADConnectionManager.BackEndDatabase = BackEndType.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"))
+            SaveSelectedAccounts(FoldersListView, _flagsListView, _accountListView2, strTaskName, REPORT_ID, CollectedShares, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"))
 
-            SaveCheckedAccounts(FoldersListView, _flagsListView, _accountListView2, strTaskName, REPORT_ID, CollectedShares, IIf(ADConnectionManager.BackEndDatabase = BackEndType.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"))
+            SaveCheckedAccounts(FoldersListView, _flagsListView, _accountListView2, strTaskName, REPORT_ID, CollectedShares, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"))
             ' Arguments bind by position, and several controls feed parameters with different
             ' names: InheritCheckBox goes to blnRemoveExplicitAccount, AllowOverwrite to
             ' ResetExisting, SkipExisting to ModifyExisting, the Inherit, Mode and Preview radios
@@ -311,14 +311,14 @@ Partial Public Class FrmCopyPermissionsWizard
             For Each strKey In SelectedDC.Keys
                 Dim strValue As String = String.Empty
                 SelectedDC.TryGetValue(strKey, strValue)
-                ReportHelpers.SaveSelectedServerForAccountEnumerationforCopy(strTaskName, IIf(ADConnectionManager.BackEndDatabase = BackEndType.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"), strKey, strValue, DCOption, "", "")
+                ReportHelpers.SaveSelectedServerForAccountEnumerationforCopy(strTaskName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"), strKey, strValue, DCOption, "", "")
             Next
 
             ' One row is written per workstation, with empty controller fields and an empty group
             ' list.
             For Each strKey In SelectedWk.Keys
                 Dim StrExtSearchGroups As String = String.Empty
-                ReportHelpers.SaveSelectedServerForAccountEnumerationforCopy(strTaskName, IIf(ADConnectionManager.BackEndDatabase = BackEndType.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"), "", "", DCOption, strKey, StrExtSearchGroups)
+                ReportHelpers.SaveSelectedServerForAccountEnumerationforCopy(strTaskName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"), "", "", DCOption, strKey, StrExtSearchGroups)
             Next
 
 

@@ -28,7 +28,7 @@ Partial Public Class frmDACWizardForPermission
         If chkLocalGroup.CheckState = CheckState.Checked Then
             strFilter = strFilter & "'" & chkLocalGroup.Text & "',"
         End If
-        If Not ReportHelpers.ISEmpty(strFilter) Then
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilter) Then
             ' Drops the last comma, so "'User'," becomes "'User'".
             strFilter = Strings.Left(strFilter, Len(strFilter) - 1)
         End If
@@ -186,7 +186,7 @@ Partial Public Class frmDACWizardForPermission
                     ' Each node contributes its text after the first backslash, prefixed with
                     ' "\\". For example, "CORP\FS01" gives "\\FS01", which then goes through
                     ' ReportHelpers.Quotes and gets a trailing comma.
-                    strTempShareStr = strTempShareStr & ReportHelpers.Quotes("\\" & strText) & ","
+                    strTempShareStr = strTempShareStr & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strText) & ","
                     objnodeShare = objnodeShare.NextNode
                 Loop
             End If
@@ -282,7 +282,7 @@ Partial Public Class frmDACWizardForPermission
                     ' When GetComputerNameFromUncPath returns False, the entry gets an " (All
                     ' Shares)" suffix, so "FS01" shows as "FS01 (All Shares)". The suffix is part
                     ' of cell 0, which OnEditFolderSettingsClick reads back as the folder name.
-                    If Not ReportHelpers.GetComputerNameFromUncPath(strSharedFolder, strShareName) Then
+                    If Not NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strSharedFolder, strShareName) Then
                         strShareName = strSharedFolder
                         strTemp = " (All Shares)"
                     Else

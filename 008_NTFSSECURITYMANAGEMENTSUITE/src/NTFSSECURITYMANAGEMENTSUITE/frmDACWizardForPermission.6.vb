@@ -101,7 +101,7 @@ Partial Public Class frmDACWizardForPermission
         ' _currentDomainName holds the chosen file path here, and Prepare reads it from this
         ' field. Cancelling the dialog leaves it empty, and nothing is imported.
         If (MainForm.dlgOpenFile.ShowDialog() = System.Windows.Forms.DialogResult.OK) Then _currentDomainName = MainForm.dlgOpenFile.FileName
-        If Not ReportHelpers.ISEmpty(_currentDomainName) Then
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(_currentDomainName) Then
             mobjProcessingDialog = New ProgressDialogController
             mobjProcessingDialog.DialogCaption = "Importing..."
             mobjProcessingDialog.DataCollectorObject = Me
@@ -229,7 +229,7 @@ EventHandlerForm_Error:
 
         Dim strNextItem As String = ""
         Dim strLine As String = ""
-        If Not ReportHelpers.ISEmpty(strFilePathName) Then
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilePathName) Then
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
             ' FreeFile returns a number above zero, so on exit a zero value means no file number
             ' was taken and no close is attempted.
@@ -259,10 +259,10 @@ EventHandlerForm_Error:
                         Dim strErrorMsg As String = String.Empty
 
                         If GB_FullVersion = False Then
-                            If ReportHelpers.GetComputerNameFromUncPath(strNextItem, strServerName) Then
-                                blnGetDomainName = ReportHelpers.GetComputerDomainName(strServerName, Nothing, Nothing, True, hwnd.ToInt32(), strNetBIOSDomainName, strDNSDomainName, objBindInfo)
+                            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strNextItem, strServerName) Then
+                                blnGetDomainName = NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strServerName, Nothing, Nothing, True, hwnd.ToInt32(), strNetBIOSDomainName, strDNSDomainName, objBindInfo)
                                 If blnGetDomainName Then
-                                    If ReportHelpers.ISEmpty(strNetBIOSDomainName) Then
+                                    If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strNetBIOSDomainName) Then
                                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
                                         GoTo ProgressBarVisibility
                                     End If
@@ -278,10 +278,10 @@ EventHandlerForm_Error:
                             End If
                         End If
 
-                        If ReportHelpers.GetComputerNameFromUncPath(strNextItem, strServerName) Then
-                            blnGetDomainName = ReportHelpers.GetComputerDomainName(strServerName, Nothing, Nothing, True, hwnd.ToInt32(), strNetBIOSDomainName, strDNSDomainName, objBindInfo)
+                        If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strNextItem, strServerName) Then
+                            blnGetDomainName = NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strServerName, Nothing, Nothing, True, hwnd.ToInt32(), strNetBIOSDomainName, strDNSDomainName, objBindInfo)
                             If blnGetDomainName Then
-                                If ReportHelpers.ISEmpty(strNetBIOSDomainName) Then
+                                If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strNetBIOSDomainName) Then
                                     MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
                                     GoTo ProgressBarVisibility
                                 End If
@@ -299,7 +299,7 @@ EventHandlerForm_Error:
 
                         ' If either name is empty, the row is still added, with an empty account
                         ' string.
-                        If Not ReportHelpers.ISEmpty(strNetBIOSDomainName) And Not ReportHelpers.ISEmpty(strDNSDomainName) Then
+                        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strNetBIOSDomainName) And Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDNSDomainName) Then
                             Dim UserName As String = String.Empty
                             ' Both names are joined behind a leading "D", so "AB" and "ab.local"
                             ' give "DAB\ab.local".
@@ -367,10 +367,10 @@ EventHandlerForm_Error:
             Dim strHostName As String
             If ADConnectionManager.BackEndDatabase = 0 Then
                 rs = CreateObject("ADODB.Recordset")
-                blnIsRsOpen = ReportHelpers.OpenRecordSet(rs, "Select * from tblHostsListForObjectEnum where [Report Name] = " & ReportHelpers.Quotes(strRepName), cn, ReportHelpers.CursorTypes.adOpenForwardOnly,
+                blnIsRsOpen = ReportHelpers.OpenRecordSet(rs, "Select * from tblHostsListForObjectEnum where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strRepName), cn, ReportHelpers.CursorTypes.adOpenForwardOnly,
                 ReportHelpers.LockTypes.adLockReadOnly)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                blnIsRsOpen = OpenRecordsetEx(cn, rs, "Select * from [" & ADConnectionManager.GetSQLTablesName() & strSQLTableName & "tblHostsListForObjectEnum] where [Report Name] = " & ReportHelpers.Quotes(strRepName))
+                blnIsRsOpen = OpenRecordsetEx(cn, rs, "Select * from [" & ADConnectionManager.GetSQLTablesName() & strSQLTableName & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strRepName))
             End If
             If blnIsRsOpen Then
                 While Not rs.eof
@@ -378,7 +378,7 @@ EventHandlerForm_Error:
 
                     strHostName = rs("Host Name").value
 
-                    If Not ReportHelpers.ISEmpty(strHostName) Then
+                    If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strHostName) Then
                         If Not collItems.Contains(strHostName) Then collItems.Add(strHostName)
                     End If
                     rs.MoveNext()
@@ -425,10 +425,10 @@ EventHandlerForm_Error:
                     ' The local back end reads tblStatus, while the SQL back end reads BRtblStatus
                     ' under the shared table prefix.
                     TempString = "Select * from [" & "tblStatus" & "] where [Src]" & " = " & _
-                    ReportHelpers.Quotes("\\" & ComputerName) & "  And [ReportName]" & " = " & ReportHelpers.Quotes(strReportName2)
+                    NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ComputerName) & "  And [ReportName]" & " = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName2)
                 Else
-                    TempString = "Select * from [" & ADConnectionManager.GetSQLTablesName() & "BRtblStatus" & "] where [Src]" & " = " & ReportHelpers.Quotes("\\" & ComputerName) & _
-                    "  And [ReportName]" & " = " & ReportHelpers.Quotes(strReportName2)
+                    TempString = "Select * from [" & ADConnectionManager.GetSQLTablesName() & "BRtblStatus" & "] where [Src]" & " = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ComputerName) & _
+                    "  And [ReportName]" & " = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName2)
                 End If
                 HasData = ReportHelpers.HasData(TempString, strSQLTableName)
                 ' Stops at the first host without a status row. An empty host list returns False.

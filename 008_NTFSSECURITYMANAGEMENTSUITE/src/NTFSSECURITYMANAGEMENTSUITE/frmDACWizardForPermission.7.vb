@@ -22,7 +22,7 @@ Partial Public Class frmDACWizardForPermission
                     If InStr(SearchServerName, "\") <> 0 Then
                         SearchServerName = Mid(SearchServerName, InStr(SearchServerName, "\") + 1)
                     End If
-                    strFilter = strFilter & ReportHelpers.Quotes("\\" & SearchServerName) & ","
+                    strFilter = strFilter & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & SearchServerName) & ","
                 Next
             End If
         End If
@@ -136,16 +136,16 @@ Partial Public Class frmDACWizardForPermission
         Dim ds As DataSet
         Dim sda As SqlClient.SqlDataAdapter
         If ADConnectionManager.BackEndDatabase = enumADCONNECTIONMANAGER.Access Then
-            If ReportHelpers.ISEmpty(strFilter) Then
-                strSQL = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] = " & ReportHelpers.Quotes("\\" & strServerName)
+            If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilter) Then
+                strSQL = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
             Else
-                strSQL = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] = " & ReportHelpers.Quotes("\\" & strServerName) & " And [Account Type] in (" & strFilter & ") order by [Account Name]"
+                strSQL = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName) & " And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
         ElseIf ADConnectionManager.BackEndDatabase = enumADCONNECTIONMANAGER.SQL Then
-            If ReportHelpers.ISEmpty(strFilter) Then
-                strSQL = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblAllAccounts] where [ServerName] = " & ReportHelpers.Quotes("\\" & strServerName)
+            If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilter) Then
+                strSQL = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
             Else
-                strSQL = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblAllAccounts] where [ServerName] = " & ReportHelpers.Quotes("\\" & strServerName) & " And [Account Type] in (" & strFilter & ") order by [Account Name]"
+                strSQL = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName) & " And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
         End If
         cn = Nothing : rs = Nothing : scn = Nothing
@@ -260,7 +260,7 @@ Partial Public Class frmDACWizardForPermission
                         Else
                             strTag = "BR"
                         End If
-                        strSQL = "Select * from [" & ADConnectionManager.GetSQLTablesName & strTag & "tblStatus] where [Src] = " & ReportHelpers.Quotes("\\" & strHostName) & "  And [ReportName] = " & ReportHelpers.Quotes(ReportName)
+                        strSQL = "Select * from [" & ADConnectionManager.GetSQLTablesName & strTag & "tblStatus] where [Src] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strHostName) & "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReportName)
                         If Not (ReportHelpers.HasData(strSQL, strDBname)) Then
                             FindMissingStatusHosts = True
                             If Not (String.IsNullOrEmpty(strHostName)) Then
@@ -326,7 +326,7 @@ Partial Public Class frmDACWizardForPermission
         If chkLocalGroup.CheckState = CheckState.Checked Then
             strFilter = strFilter & "" + "'" & chkLocalGroup.Text & "',"
         End If
-        If Not (ReportHelpers.ISEmpty(strFilter)) Then strFilter = Microsoft.VisualBasic.Left(strFilter, Len(strFilter) - 1)
+        If Not (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilter)) Then strFilter = Microsoft.VisualBasic.Left(strFilter, Len(strFilter) - 1)
         UpdateAccountListButtons()
     End Sub
 

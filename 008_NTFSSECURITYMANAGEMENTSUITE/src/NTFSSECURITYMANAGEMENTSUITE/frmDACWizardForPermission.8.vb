@@ -47,7 +47,7 @@ Partial Public Class frmDACWizardForPermission
         If DatabaseHelper.ISEmpty(strHostString) = False Then
             strHostString = VB.Left(strHostString, VB.Len(strHostString) - 1)
         End If
-        If ADConnectionManager.BackEndDatabase = BackEndType.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If DatabaseHelper.ISEmpty(strFilter) Then
                 strSelectData = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in ( " & strHostString & ")"
             Else
@@ -56,7 +56,7 @@ Partial Public Class frmDACWizardForPermission
                 strSelectData = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in (" & strHostString & ")  And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
 
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndType.Sql Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If DatabaseHelper.ISEmpty(strFilter) Then
                 ' A "]" in the database name is doubled so the name stays inside its brackets.
                 strSelectData = "Select distinct [Account Name],[Account Type],[ServerName] from [" & Replace(strDBName, "]", "]]") & "].dbo.[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblAllAccounts] where [ServerName] in ( " & strHostString & ")"
@@ -70,7 +70,7 @@ Partial Public Class frmDACWizardForPermission
         ' The grid is unbound before querying, so a failed open or fill leaves it empty instead of
         ' showing the previous results.
         objgrdview.DataSource = Nothing
-        If ADConnectionManager.BackEndDatabase = BackEndType.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If DatabaseHelper.OpenOLEDBConnection(objOLEDBConnection, strDBName) = True Then
                 objOLEdbDataAdapter = New OleDbDataAdapter(strSelectData, objOLEDBConnection)
 
@@ -79,7 +79,7 @@ Partial Public Class frmDACWizardForPermission
                 objgrdview.DataSource = objDataset.Tables("ResultTable")
             End If
             DatabaseHelper.CloseOLEDBConnection(objOLEDBConnection)
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndType.Sql Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             ' No database name is passed to the SQL Server connection; the query reaches the right
             ' database through the [db].dbo. prefix on the table name.

@@ -50,12 +50,12 @@ Partial Public Class frmDACWizardForPermission
 
                         ' IIf is an ordinary function, so both DbName and SingleSQLDbName are
                         ' evaluated on every pass; only the chosen result is passed on.
-                        Me.AddDCAllAccountsListToListView(object1, IIf(BackEndDatabase = ADConnectionManager.DatabaseType.Access, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                        Me.AddDCAllAccountsListToListView(object1, IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
                     Next
 
                     For Each Wksobject1 As String In Me.SelectedWk.Keys
 
-                        Me.AddAllWksAccountsListToListView(Wksobject1, IIf(BackEndDatabase = ADConnectionManager.DatabaseType.Access, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                        Me.AddAllWksAccountsListToListView(Wksobject1, IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
                     Next
 
                 Case "AddProfileShares"
@@ -191,16 +191,16 @@ Partial Public Class frmDACWizardForPermission
         Dim CnEnum1, rsEnum1 As Object
         CnEnum1 = Nothing
         rsEnum1 = Nothing
-        If BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' Server names in the inventory carry a leading "\\", so a key such as "FS01" is
             ' matched as "\\FS01".
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & ReportHelpers.Quotes("\\" & strServerName) ' This line modified for Win2k8 support.
-        ElseIf BackEndDatabase = ADConnectionManager.DatabaseType.SQLServer Then
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName) ' This line modified for Win2k8 support.
+        ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ' This line modified for Win2k8 support.         
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & ADConnectionManager.GetSQLTablesName & strDBName & "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = " & ReportHelpers.Quotes("\\" & strServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & ADConnectionManager.GetSQLTablesName & strDBName & "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
         End If
 
-        If BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             CnEnum1 = CreateObject("ADODB.Connection")
             rsEnum1 = CreateObject("ADODB.Recordset")
@@ -227,7 +227,7 @@ Partial Public Class frmDACWizardForPermission
             ' Server path closes only after a successful open.
             ReportHelpers.CloseConnection(CnEnum1)
 
-        ElseIf BackEndDatabase = ADConnectionManager.DatabaseType.SQLServer Then
+        ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             If ReportHelpers.OpenDBConnectionEx(CnEnum1, strDBName) Then
                 If mGlob.OpenRecordsetEx(CnEnum1, rsEnum1, strQuery) Then
@@ -295,14 +295,14 @@ Partial Public Class frmDACWizardForPermission
         CnEnum1 = Nothing
         rsEnum1 = Nothing
 
-        If BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & ReportHelpers.Quotes("\\" & ServerName) ' Code modified for win2k8 support.
-        ElseIf BackEndDatabase = ADConnectionManager.DatabaseType.SQLServer Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName) ' Code modified for win2k8 support.
+        ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             'Code modified for win2k8 support.
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblAllAccounts] where [ServerName]= " & ReportHelpers.Quotes("\\" & ServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
         End If
 
-        If BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             CnEnum1 = CreateObject("ADODB.Connection")
             rsEnum1 = CreateObject("ADODB.Recordset")
@@ -325,7 +325,7 @@ Partial Public Class frmDACWizardForPermission
             End If
             ReportHelpers.CloseConnection(CnEnum1)
 
-        ElseIf BackEndDatabase = ADConnectionManager.DatabaseType.SQLServer Then
+        ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             If ReportHelpers.OpenDBConnectionEx(CnEnum1, strDBName) Then
                 If mGlob.OpenRecordsetEx(CnEnum1, rsEnum1, strQuery) Then

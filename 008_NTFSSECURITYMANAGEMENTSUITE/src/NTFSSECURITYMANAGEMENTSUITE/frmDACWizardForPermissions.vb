@@ -375,9 +375,9 @@ Partial Public Class frmDACWizardForPermission
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     ' Src holds the server with a "\\" prefix, so the prefix is added back before
                     ' comparing.
-                    SelectString = "Select * from tblStatus where [Src] = " & NtfsSecurityReports.ReportHelpers.Quotes("\\" & strReportUser) & "  And [ReportName] = " & NtfsSecurityReports.ReportHelpers.Quotes(strReportName)
+                    SelectString = "Select * from tblStatus where [Src] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strReportUser) & "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName)
                 ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                    SelectString = "Select * from [" & ADConnectionManager.GetSQLTablesName & "BRtblStatus] where [Src] = " & NtfsSecurityReports.ReportHelpers.Quotes("\\" & strReportUser) & "  And [ReportName] = " & NtfsSecurityReports.ReportHelpers.Quotes(strReportName)
+                    SelectString = "Select * from [" & ADConnectionManager.GetSQLTablesName & "BRtblStatus] where [Src] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strReportUser) & "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName)
 
                 End If
 

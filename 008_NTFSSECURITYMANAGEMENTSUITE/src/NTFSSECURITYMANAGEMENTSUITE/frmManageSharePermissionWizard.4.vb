@@ -39,14 +39,14 @@ Partial Public Class frmManageSharePermissionWizard
                                     rs.AddNew()
                                     ' Server Name is set only when a computer name can be taken
                                     ' from the UNC path. Otherwise the column keeps its default.
-                                    If ReportHelpers.GetComputerNameFromUncPath(row.Cells(0).Value, shareServerName) = True Then
+                                    If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(row.Cells(0).Value, shareServerName) = True Then
                                         rs("Server Name").Value = shareServerName   'If the server name is present then it will be true 
                                     End If
                                     Dim ntfsReport As New NTFSManagerDataCom.BuiltinReports
                                     ' If the first lookup returns an empty SID, it is retried
                                     ' through mGlob with the share row's Tag.
                                     Dim accountsid As String = ntfsReport.GetAccountSid(row1.Cells(0).Value, shareServerName)
-                                    If ReportHelpers.ISEmpty(accountsid) Then
+                                    If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(accountsid) Then
                                         accountsid = mGlob.GetAccountSid(row1.Cells(0).Value, shareServerName, row.Tag)
                                     End If
                                     mGlob.WriteToLog(10, row1.Cells(0).Value & "-" & accountsid & "-" & shareServerName, MODULE_NAME, "SavePermisisonsForNewAccountsDB")
@@ -124,7 +124,7 @@ Partial Public Class frmManageSharePermissionWizard
                                                 lstSelectedAccounts.Add(node.Text)
                                             End If
                                             Dim shareServerName As String = ""
-                                            If ReportHelpers.GetComputerNameFromUncPath(row.Cells(0).Value, shareServerName) = True Then
+                                            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(row.Cells(0).Value, shareServerName) = True Then
                                                 rs("Server Name").Value = shareServerName   'If the server name is present then it will be true 
                                             End If
                                             Try
@@ -200,7 +200,7 @@ Partial Public Class frmManageSharePermissionWizard
                                 ' The first entry with a non-empty ShareLocalPath supplies the
                                 ' local path for the share.
                                 For Each aceItem As ACE_Information In shareAceInfo
-                                    If Not ReportHelpers.ISEmpty(aceItem.ShareLocalPath) Then
+                                    If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(aceItem.ShareLocalPath) Then
                                         shareLocalPath = aceItem.ShareLocalPath
                                         Exit For
                                     End If
@@ -208,7 +208,7 @@ Partial Public Class frmManageSharePermissionWizard
 
                                 rs.AddNew()
                                 Dim shareServerName As String = ""
-                                If ReportHelpers.GetComputerNameFromUncPath(row.Cells(0).Value, shareServerName) = True Then
+                                If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(row.Cells(0).Value, shareServerName) = True Then
                                     rs("Server Name").Value = shareServerName   'If the server name is present then it will be true 
                                 End If
 

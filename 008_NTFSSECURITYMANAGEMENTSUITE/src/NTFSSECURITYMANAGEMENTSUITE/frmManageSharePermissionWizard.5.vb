@@ -54,7 +54,7 @@ Partial Public Class frmManageSharePermissionWizard
 
                                     ' Server Name is filled only when a computer name can be
                                     ' parsed from the UNC path.
-                                    If ReportHelpers.GetComputerNameFromUncPath(row.Cells(0).Value, names) Then myRs("Server Name").Value = names
+                                    If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(row.Cells(0).Value, names) Then myRs("Server Name").Value = names
                                     myRs("Domain Name").Value = itm.DomainName
                                     myRs("Share Path").Value = row.Cells(0).Value
                                     myRs("Share Name").Value = System.IO.Path.GetFileName(row.Cells(0).Value)
@@ -112,7 +112,7 @@ Partial Public Class frmManageSharePermissionWizard
                             Dim names As String = ""
                             myRs.AddNew()
 
-                            If ReportHelpers.GetComputerNameFromUncPath(row.Cells(0).Value, names) Then _
+                            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(row.Cells(0).Value, names) Then _
                                myRs("Server Name").Value = names
                             ' Each path is added to lstSelectedShares only once.
                             If Not lstSelectedShares.Contains(row.Cells(0).Value) Then
@@ -199,9 +199,9 @@ Partial Public Class frmManageSharePermissionWizard
             If mGlob.GB_FullVersion = False Then
                 ' Outside the full version, the share's computer must resolve to a domain, or the
                 ' add is refused.
-                If ReportHelpers.GetComputerNameFromUncPath(strFolderPath, ComputerName) = True Then
-                    If ReportHelpers.GetComputerDomainName(ComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, pWindowsDomain, DomainName, RetObj) = True Then
-                        If ReportHelpers.ISEmpty(pWindowsDomain) = True Then
+                If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strFolderPath, ComputerName) = True Then
+                    If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(ComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, pWindowsDomain, DomainName, RetObj) = True Then
+                        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(pWindowsDomain) = True Then
                             MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap)
                             Exit Sub
                         End If
@@ -220,14 +220,14 @@ Partial Public Class frmManageSharePermissionWizard
             End If
             ''''''''''''''''''''''''''''''''''''''''''''''''
 
-            ReportHelpers.GetComputerNameFromUncPath(strFolderPath, ComputerName)
+            NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strFolderPath, ComputerName)
 
             ' Return values are ignored here; when either name is empty, the share is added with
             ' an empty name below.
-            ReportHelpers.GetComputerDomainName(ComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, pWindowsDomain, DomainName, RetObj)
+            NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(ComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, pWindowsDomain, DomainName, RetObj)
 
 
-            If ReportHelpers.ISEmpty(pWindowsDomain) = False And ReportHelpers.ISEmpty(DomainName) = False Then
+            If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(pWindowsDomain) = False And NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(DomainName) = False Then
                 Dim pstrTempUserName As String
                 pstrTempUserName = String.Empty
                 pstrTempUserName = "D" + pWindowsDomain + "\" + DomainName

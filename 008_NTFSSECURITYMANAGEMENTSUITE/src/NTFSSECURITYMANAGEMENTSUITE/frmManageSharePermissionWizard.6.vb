@@ -218,7 +218,7 @@ Partial Public Class frmManageSharePermissionWizard
                     ' Each share adds one " [Share Path] = <quoted path> Or" term. For two shares
                     ' a and b, the clause reads "Where [Share Path] = <a> Or [Share Path] = <b>"
                     ' once the last Or is trimmed.
-                    strWheresql = strWheresql & " [Share Path] = " & ReportHelpers.Quotes(rows.Cells(0).Value) & " Or"
+                    strWheresql = strWheresql & " [Share Path] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(rows.Cells(0).Value) & " Or"
                 End If
             Next
 
@@ -375,7 +375,7 @@ Partial Public Class frmManageSharePermissionWizard
                             ' _aceInformationList gathers the entries of all shares in the run.
                             _accessEntries.Clear()
                             Dim machineName As String = ""
-                            If ReportHelpers.GetComputerNameFromUncPath(ShareData.SharePath, machineName) Then
+                            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(ShareData.SharePath, machineName) Then
                                 ' The last path segment is the share name, e.g. "\\server\data"
                                 ' gives "data". Paths from which no computer name can be read are
                                 ' skipped.
@@ -392,7 +392,7 @@ Partial Public Class frmManageSharePermissionWizard
                                     objShareFilterData.Ace = useraccount
                                     objShareFilterData.Parent = ShareData
                                     _aceInformationList.Add(objShareFilterData.Ace)
-                                    If ReportHelpers.ISEmpty(objShareFilterData.Ace.UserName) = False Then
+                                    If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(objShareFilterData.Ace.UserName) = False Then
                                         ' Invoke runs RemoveAce on the UI thread and waits for it,
                                         ' one entry at a time. Entries with an empty user name are
                                         ' still kept in _aceInformationList but are not passed on.

@@ -22,7 +22,7 @@ Partial Public Class frmManageSharePermissionWizard
         Try
 
             strTable = StartupModule.GObj_DataHandler.DbName("SharePermissionManager")
-            ReportHelpers.DeleteTableRows("tblAccountsList", strTable, "[Server Name] = " & ReportHelpers.Quotes(ServerName) & "AND [Share Path] = " & ReportHelpers.Quotes(SharePath))
+            ReportHelpers.DeleteTableRows("tblAccountsList", strTable, "[Server Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ServerName) & "AND [Share Path] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(SharePath))
             cnn = CreateObject("ADODB.Connection")
 
             If ReportHelpers.OpenConnection(cnn, strTable) = False Then
@@ -133,7 +133,7 @@ Partial Public Class frmManageSharePermissionWizard
 
                 _searchTextBox.Text = String.Empty
             Else
-                MessageBox.Show(ReportHelpers.Quotes(strAccountName) & " already exists in the list.", gStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show(NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strAccountName) & " already exists in the list.", gStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
         Else
             MessageBox.Show("Enter a valid account name in Domain Name\Account Name format.", gStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -160,7 +160,7 @@ Partial Public Class frmManageSharePermissionWizard
         Dim strDataToMatch As String
 
         On Error Resume Next
-        If ReportHelpers.ISEmpty(strAccountName) = False Then
+        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strAccountName) = False Then
             Err.Clear()
             For index1 = 0 To objListView.Rows.Count - 1
                 For index2 = 0 To objListView.ColumnCount - 1

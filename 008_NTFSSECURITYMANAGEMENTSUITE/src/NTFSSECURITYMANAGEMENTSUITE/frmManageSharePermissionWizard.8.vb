@@ -189,10 +189,10 @@ Partial Public Class frmManageSharePermissionWizard
                         lstrprevuser = String.Empty
 
                         If Not GB_FullVersion Then
-                            If (ReportHelpers.GetComputerNameFromUncPath(lstrSharedFolder, lstrcomputerName)) Then
+                            If (NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(lstrSharedFolder, lstrcomputerName)) Then
                                 If (Not larrdct.Contains(lstrcomputerName)) Then
-                                    If (ReportHelpers.GetComputerDomainName(lstrcomputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), lstrprevdomain, lstrprevuser, lblnComputerAccount)) Then
-                                        If (Not ReportHelpers.ISEmpty(lstrprevdomain)) Then
+                                    If (NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(lstrcomputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), lstrprevdomain, lstrprevuser, lblnComputerAccount)) Then
+                                        If (Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(lstrprevdomain)) Then
 
                                         Else
                                             ' An empty domain skips only this share. The computer
@@ -222,10 +222,10 @@ Partial Public Class frmManageSharePermissionWizard
                             End If
                         End If
 
-                        If (ReportHelpers.GetComputerNameFromUncPath(lstrSharedFolder, lstrcomputerName)) Then
+                        If (NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(lstrSharedFolder, lstrcomputerName)) Then
                             If (Not larrdct.Contains(lstrcomputerName)) Then
-                                If (ReportHelpers.GetComputerDomainName(lstrcomputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), lstrprevdomain, lstrprevuser, lblnComputerAccount)) Then
-                                    If (Not ReportHelpers.ISEmpty(lstrprevdomain)) Then
+                                If (NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(lstrcomputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), lstrprevdomain, lstrprevuser, lblnComputerAccount)) Then
+                                    If (Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(lstrprevdomain)) Then
 
                                     Else
                                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, GStr_MsgCap)
@@ -525,7 +525,7 @@ Partial Public Class frmManageSharePermissionWizard
                 _selectedAccountsView.Items.Add(LCase(lstrUserName), lstrUserName, "")
                 _accountFilterBox.Text = String.Empty
             Else
-                MessageBox.Show(ReportHelpers.Quotes(lstrUserName) + " already exists in the list.", GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show(NTFSSecurityManagementSuiteCommon.mGlob.Quotes(lstrUserName) + " already exists in the list.", GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
         Else
             MessageBox.Show("Enter a valid account name in Domain Name\Account Name format.", GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)

@@ -380,7 +380,7 @@ ErrPart:
             If ReportHelpers.OpenConnection(objConn, strDBFullPath) Then
                 ' In Access the table has no prefix, while the SQL Server table below carries the
                 ' "ManagerPowerSearch" prefix. Keep both queries in step if the schema changes.
-                If ReportHelpers.OpenRecordSet(objRS, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE [TaskName] = " & ReportHelpers.Quotes(strReportID), objConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly) Then
+                If ReportHelpers.OpenRecordSet(objRS, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID), objConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly) Then
                     If Not objRS.EOF Then
                         ' Only the exact value "Y" maps to True; anything else leaves the flag
                         ' False.
@@ -395,7 +395,7 @@ ErrPart:
             End If
         ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.BE_DATABASE.BE_DATABASE_MSSQLSERVER Then
             If ReportHelpers.OpenDBConnectionEx(objConn, strDBFullPath) Then
-                If (mGlob.OpenRecordsetEx(objConn, objRS, "SELECT * FROM [ManagerPowerSearchtblFolderPermReportLevelOptions] WHERE [TaskName] = " & ReportHelpers.Quotes(strReportID))) Then
+                If (mGlob.OpenRecordsetEx(objConn, objRS, "SELECT * FROM [ManagerPowerSearchtblFolderPermReportLevelOptions] WHERE [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID))) Then
                     If Not objRS.EOF Then
                         blnHideIdenticalPermissions = IIf(objRS("Hide Identical Permissions").Value = "Y", True, False)
                         blnIncludeFiles = IIf(objRS("Include Files").Value = "Y", True, False)
@@ -434,7 +434,7 @@ ExitPart:
         Try
             If lstSavedReports.SelectedItems.Count > 0 Then
                 strSearch = lstSavedReports.SelectedItems(0).Text
-                dlgResult = MessageBox.Show("Do you want to delete " & ReportHelpers.Quotes(strSearch) & "?", mVariables.GStr_MsgCap, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+                dlgResult = MessageBox.Show("Do you want to delete " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strSearch) & "?", mVariables.GStr_MsgCap, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
 
                 If dlgResult = DialogResult.Yes Then
                     RemoveSearch(strSearch)
@@ -482,11 +482,11 @@ ExitPart:
                 ' passes the bare table name.
                 strFullTableName = "[ManagerPowerSearch" & strTableName & "]"
                 If ADConnectionManager.BackEndDatabase = ADConnectionManager.BE_DATABASE.BE_DATABASE_MSACCESS Then
-                    ReportHelpers.DeleteTableRows(strTableName, CurrentPath("ManagerPowerSearch.dat", True), "[TaskName]=" & ReportHelpers.Quotes(SearchName))
+                    ReportHelpers.DeleteTableRows(strTableName, CurrentPath("ManagerPowerSearch.dat", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(SearchName))
                 Else
                     ' The SQL Server database name is built from NTFS_AUDITOR, a hyphen and this
                     ' computer's name.
-                    ReportHelpers.ZapSQLTable(strFullTableName, NTFS_AUDITOR & "-" & My.Computer.Name, "[TaskName]=" & ReportHelpers.Quotes(SearchName))
+                    ReportHelpers.ZapSQLTable(strFullTableName, NTFS_AUDITOR & "-" & My.Computer.Name, "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(SearchName))
                 End If
             Next
             ' Reloading refreshes the list and the button states, so the deleted row and any stale

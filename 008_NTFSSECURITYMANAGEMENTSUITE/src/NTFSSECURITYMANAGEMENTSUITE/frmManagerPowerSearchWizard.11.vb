@@ -26,7 +26,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
         Try
             ' Any back end other than Access takes the SQL Server path here.
-            If ADConnectionManager.BackEndDatabase = DBType.MsAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConnection = CreateObject("ADODB.Connection")
                 bConnected = ReportHelpers.OpenConnection(objConnection, StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"))
             Else
@@ -41,16 +41,16 @@ Partial Public Class frmManagerPowerSearchWizard
                 ' ADO option 128 is adExecuteNoRecords, so the delete returns no recordset.
                 ' Removing the rows for this TaskName and Enum Object Type first means saving a
                 ' profile again replaces its row instead of adding a duplicate.
-                If ADConnectionManager.BackEndDatabase = DBType.MsAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     'Delete the existing profile from the table... in case the record already exists
-                    objConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(objscanprofilename) & " and [Enum Object Type] = " & ReportHelpers.Quotes(objEnumType), , CShort(128))
+                    objConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objscanprofilename) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objEnumType), , CShort(128))
                     objRSTmp = CreateObject("ADODB.Recordset")
                     ' The 1=2 filter opens an empty recordset that still carries the table's
                     ' columns, so it is used only for AddNew.
                     bRSOpened = ReportHelpers.OpenRecordSet(objRSTmp, "Select * from tblHostsListForObjectEnum where 1=2", objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 Else
                     'Delete the existing profile from the table... in case the record already exists
-                    objConnection.Execute("Delete from [ManagerPowerSearchtblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(objscanprofilename) & " and [Enum Object Type] = " & ReportHelpers.Quotes(objEnumType), , CShort(128))
+                    objConnection.Execute("Delete from [ManagerPowerSearchtblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objscanprofilename) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objEnumType), , CShort(128))
                     bRSOpened = mGlob.OpenRecordsetEx(objConnection, objRSTmp, "Select * from [ManagerPowerSearchtblHostsListForObjectEnum] where 1=2")
                 End If
 
@@ -66,7 +66,7 @@ Partial Public Class frmManagerPowerSearchWizard
                     objRSTmp("ProfileName") = objProfileName
                     objRSTmp.Update()
 
-                    If ADConnectionManager.BackEndDatabase = DBType.MsAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(objRSTmp, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(objRSTmp)
@@ -75,7 +75,7 @@ Partial Public Class frmManagerPowerSearchWizard
                 End If
 
 
-                If ADConnectionManager.BackEndDatabase = DBType.MsAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objConnection)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objConnection)
@@ -115,10 +115,10 @@ Partial Public Class frmManagerPowerSearchWizard
         Try
             ' If the back end is neither Access nor SQL Server, nothing connects and the method
             ' does nothing.
-            If ADConnectionManager.BackEndDatabase = DBType.MsAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConnection = CreateObject("ADODB.Connection")
                 bConnected = ReportHelpers.OpenConnection(objConnection, StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"))
-            ElseIf ADConnectionManager.BackEndDatabase = DBType.SQLServerDB Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 bConnected = ReportHelpers.OpenDBConnectionEx(objConnection, StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"))
             End If
 
@@ -127,14 +127,14 @@ Partial Public Class frmManagerPowerSearchWizard
                 objscanprofilename = objScanProfileFullName
 
 
-                If ADConnectionManager.BackEndDatabase = DBType.MsAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     'Delete the existing profile from the table... in case the record already exists
-                    objConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(objScanProfileFullName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(objEnumType), , CShort(128))
+                    objConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objScanProfileFullName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objEnumType), , CShort(128))
                     objRSTmp = CreateObject("ADODB.Recordset")
                     bRSOpened = ReportHelpers.OpenRecordSet(objRSTmp, "Select * from tblHostsListForObjectEnum where 1=2", objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = DBType.SQLServerDB Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     'Delete the existing profile from the table... in case the record already exists
-                    objConnection.Execute("Delete from [ManagerPowerSearchtblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(objScanProfileFullName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(objEnumType), , CShort(128))
+                    objConnection.Execute("Delete from [ManagerPowerSearchtblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objScanProfileFullName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objEnumType), , CShort(128))
                     bRSOpened = mGlob.OpenRecordsetEx(objConnection, objRSTmp, "Select * from [ManagerPowerSearchtblHostsListForObjectEnum] where 1=2")
                 End If
 
@@ -151,7 +151,7 @@ Partial Public Class frmManagerPowerSearchWizard
                     objRSTmp("ProfileName") = objProfileName
                     objRSTmp.Update()
 
-                    If ADConnectionManager.BackEndDatabase = DBType.MsAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(objRSTmp, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(objRSTmp)
@@ -159,7 +159,7 @@ Partial Public Class frmManagerPowerSearchWizard
                 End If
 
 
-                If ADConnectionManager.BackEndDatabase = DBType.MsAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objConnection)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objConnection)
@@ -243,7 +243,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
         ' Old rows for the task are deleted before the connection below is opened, so they are
         ' gone even if that open fails.
-        ReportHelpers.DeleteTableRows("tblAccountsList", strDBName, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+        ReportHelpers.DeleteTableRows("tblAccountsList", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
         objConnection = CreateObject("ADODB.Connection")
         If ReportHelpers.OpenConnection(objConnection, strDBName) Then
 
@@ -254,7 +254,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
                     objRStmp.AddNew()
                     ' A blank or whitespace-only task name leaves TaskName unset on the new row.
-                    If (ReportHelpers.ISEmpty(Trim(strTaskName)) = False) Then
+                    If (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(strTaskName)) = False) Then
                         objRStmp("TaskName").Value = strTaskName
                     End If
 
@@ -295,10 +295,10 @@ Partial Public Class frmManagerPowerSearchWizard
 
         bConnected = False
         bRSOpened = False
-        If ADConnectionManager.BackEndDatabase = DBType.MsAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConnection = CreateObject("ADODB.Connection")
             bConnected = ReportHelpers.OpenConnection(objConnection, StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"))
-        ElseIf ADConnectionManager.BackEndDatabase = DBType.SQLServerDB Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             bConnected = ReportHelpers.OpenDBConnectionEx(objConnection, StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"))
         End If
 
@@ -306,14 +306,14 @@ Partial Public Class frmManagerPowerSearchWizard
             strscanprofilename = objScanProfileFullName
 
 
-            If ADConnectionManager.BackEndDatabase = DBType.MsAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 'Delete the existing profile from the table... in case the record already exists
-                objConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strscanprofilename) & " and [Enum Object Type] = " & ReportHelpers.Quotes(objEnumType), , CShort(128))
+                objConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strscanprofilename) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objEnumType), , CShort(128))
                 objRSTmp = CreateObject("ADODB.Recordset")
                 bRSOpened = ReportHelpers.OpenRecordSet(objRSTmp, "Select * from tblHostsListForObjectEnum where 1=2", objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-            ElseIf ADConnectionManager.BackEndDatabase = DBType.SQLServerDB Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 'Delete the existing profile from the table... in case the record already exists
-                objConnection.Execute("Delete from [ManagerPowerSearchtblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strscanprofilename) & " and [Enum Object Type] = " & ReportHelpers.Quotes(objEnumType), , CShort(128))
+                objConnection.Execute("Delete from [ManagerPowerSearchtblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strscanprofilename) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objEnumType), , CShort(128))
                 bRSOpened = mGlob.OpenRecordsetEx(objConnection, objRSTmp, "Select * from [ManagerPowerSearchtblHostsListForObjectEnum] where 1=2")
             End If
 
@@ -337,7 +337,7 @@ Partial Public Class frmManagerPowerSearchWizard
                     objRSTmp.Update()
                 Next
 
-                If ADConnectionManager.BackEndDatabase = DBType.MsAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(objRSTmp, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(objRSTmp)
@@ -345,7 +345,7 @@ Partial Public Class frmManagerPowerSearchWizard
             End If
 
 
-            If ADConnectionManager.BackEndDatabase = DBType.MsAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(objConnection)
             Else
                 ReportHelpers.CloseDBConnectionEx(objConnection)

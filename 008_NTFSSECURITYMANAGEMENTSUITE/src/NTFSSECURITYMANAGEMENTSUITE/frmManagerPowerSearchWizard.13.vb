@@ -131,7 +131,7 @@ Partial Public Class frmManagerPowerSearchWizard
             objConnection = CreateObject("ADODB.Connection")
             RsTab = CreateObject("ADODB.Recordset")
             If ReportHelpers.OpenConnection(objConnection, strDBFullPath) = True Then
-                If ReportHelpers.OpenRecordSet(RsTab, ("SELECT * FROM [tblFolderPermReportLevelOptions] WHERE [TaskName] = " & ReportHelpers.Quotes(strReportID)), objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly) Then
+                If ReportHelpers.OpenRecordSet(RsTab, ("SELECT * FROM [tblFolderPermReportLevelOptions] WHERE [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID)), objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly) Then
                     If Not RsTab.EOF Then
                         ' Only the exact stored value "Y" counts as true; anything else, including
                         ' an empty value, gives False.
@@ -145,7 +145,7 @@ Partial Public Class frmManagerPowerSearchWizard
             End If
         ElseIf BackEndDatabase = 1 Then
             If ReportHelpers.OpenDBConnectionEx(objConnection, strDBFullPath) = True Then
-                If (mGlob.OpenRecordsetEx(objConnection, RsTab, ("SELECT * FROM [ManagerPowerSearchtblFolderPermReportLevelOptions] WHERE [TaskName] = " & ReportHelpers.Quotes(strReportID))) = True) Then
+                If (mGlob.OpenRecordsetEx(objConnection, RsTab, ("SELECT * FROM [ManagerPowerSearchtblFolderPermReportLevelOptions] WHERE [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID))) = True) Then
                     If Not RsTab.EOF Then
                         blnHideIdenticalPermissions = IIf(RsTab("Hide Identical Permissions").Value = "Y", True, False)
                         blnIncludeFiles = IIf(RsTab("Include Files").Value = "Y", True, False)
@@ -217,7 +217,7 @@ LineExit:
 
         ' TMp_Manager_Report is filled only for SQL Server and prefixes the table name there; for
         ' Access it stays empty.
-        strSQLQuery = "Select * from [" & TMp_Manager_Report & "tblSharedFoldersList] where [TaskName] = " & ReportHelpers.Quotes(strReportName)
+        strSQLQuery = "Select * from [" & TMp_Manager_Report & "tblSharedFoldersList] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName)
         If blnSearchStartString = True Then
             If BackEndDatabase = 0 Then
                 RsTab = CreateObject("ADODB.Recordset")

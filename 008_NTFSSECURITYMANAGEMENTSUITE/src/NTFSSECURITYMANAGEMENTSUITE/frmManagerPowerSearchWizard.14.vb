@@ -29,7 +29,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
             ' The table prefix stays empty on the file backend, so the bare table name is used
             ' there.
-            strQuery = "Select distinct * from [" & strTableprefixname & "tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strTaskName) & " And [Enum Object Type] = " & ReportHelpers.Quotes(strEnumObject)
+            strQuery = "Select distinct * from [" & strTableprefixname & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " And [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObject)
             If dbOpen Then
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     rstHostsList = CreateObject("ADODB.Recordset")
@@ -145,7 +145,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
 
                 rstReport = CreateObject("ADODB.Recordset")
-                rstReport = cnnManagerDB.Execute("Select count(*) as FldCount from [" & strTableprefixname & "tblSearchReports] where [TaskName]=" & ReportHelpers.Quotes(strTaskName))
+                rstReport = cnnManagerDB.Execute("Select count(*) as FldCount from [" & strTableprefixname & "tblSearchReports] where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
                 ' A nonzero state means the recordset is open and holds the count row.
                 If rstReport.state Then
                     If rstReport("FldCount").Value = 0 Then
@@ -225,11 +225,11 @@ Partial Public Class frmManagerPowerSearchWizard
         If ADConnectionManager.BackEndDatabase = 0 Then
             ' Server names are matched with a leading "\\", so a bare name such as SRV01 is
             ' queried as \\SRV01.
-            strquery = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & ReportHelpers.Quotes("\\" & strServerName)
+            strquery = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
             ' On the SQL backend the table is qualified with the database name and dbo schema,
             ' because the connection is opened without naming a database.
-            strquery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = " & ReportHelpers.Quotes("\\" & strServerName)
+            strquery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
         End If
 
         Dim cnnSQLServerInstance As System.Data.OleDb.OleDbConnection = Nothing

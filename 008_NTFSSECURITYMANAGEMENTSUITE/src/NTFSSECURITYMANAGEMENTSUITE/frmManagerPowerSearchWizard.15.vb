@@ -96,11 +96,11 @@ Partial Public Class frmManagerPowerSearchWizard
         Dim strSql As String = String.Empty
         objConnection = Nothing
         objRecordSet = Nothing
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DataBaseType.Access Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' The ServerName column is matched with a leading double backslash, so server FS01
             ' matches only rows stored as \\FS01.
             strSql = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & DataAccessLayer.DatabaseHelper.Quotes("\\" & ServerName)
-        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DataBaseType.MSSQLServer Then
+        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ' A closing bracket in the database name is doubled so the name stays inside one
             ' bracketed identifier, e.g. a]b becomes [a]]b]. The query names the table by
             ' database, so strDBName picks the database on the server.
@@ -108,7 +108,7 @@ Partial Public Class frmManagerPowerSearchWizard
         End If
         ' If the back end is neither Access nor SQL Server, strSql stays empty and neither branch
         ' runs, so nothing is loaded.
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DataBaseType.Access Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConnection = CreateObject("ADODB.Connection")
             objRecordSet = CreateObject("ADODB.Recordset")
             If DataAccessLayer.DatabaseHelper.OpenConnection(objConnection, strDBName) Then
@@ -139,7 +139,7 @@ Partial Public Class frmManagerPowerSearchWizard
             ' On Access the connection is closed even when the recordset did not open. The SQL
             ' Server branch closes only a connection that opened.
             DataAccessLayer.DatabaseHelper.CloseConnection(objConnection)
-        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DataBaseType.MSSQLServer Then
+        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             If DataAccessLayer.DatabaseHelper.OpenDBConnectionEx(objConnection, strDBName) Then
                 If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(objConnection, objRecordSet, strSql) Then
@@ -175,12 +175,12 @@ Partial Public Class frmManagerPowerSearchWizard
         Dim strSql As String = String.Empty
         objConnection = Nothing
         objRecordSet = Nothing
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DataBaseType.Access Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strSql = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & DataAccessLayer.DatabaseHelper.Quotes("\\" & strServerName)
-        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DataBaseType.MSSQLServer Then
+        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strSql = "Select [Account Name],[Account Type],[ServerName] from [" & Replace(strDBName, "]", "]]") & "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = " & DataAccessLayer.DatabaseHelper.Quotes("\\" & strServerName)
         End If
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DataBaseType.Access Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConnection = CreateObject("ADODB.Connection")
             objRecordSet = CreateObject("ADODB.Recordset")
             If DataAccessLayer.DatabaseHelper.OpenConnection(objConnection, strDBName) Then
@@ -202,7 +202,7 @@ Partial Public Class frmManagerPowerSearchWizard
                 End If
             End If
             DataAccessLayer.DatabaseHelper.CloseConnection(objConnection)
-        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DataBaseType.MSSQLServer Then
+        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             If DataAccessLayer.DatabaseHelper.OpenDBConnectionEx(objConnection, strDBName) Then
                 If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(objConnection, objRecordSet, strSql) Then

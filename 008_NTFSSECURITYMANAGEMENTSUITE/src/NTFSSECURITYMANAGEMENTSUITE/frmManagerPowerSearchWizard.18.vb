@@ -193,14 +193,14 @@ NEXTTSHARE:
             ' The back end decides both the connection type and the table name. A file back end
             ' uses tblPowerSearchFolderSearchoption; any other uses
             ' PermissionManagertblPowerSearchFolderSearchoption.
-            If ADConnectionManager.BackEndDatabase = BackEnd.File Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConnection = CreateObject("ADODB.Connection", "")
                 blnConnection = DatabaseHelper.OpenConnection(objConnection, ReportDataContext.Gobj_Manager_DataHandler.DbName("Manager Power Search"))
             Else
                 blnConnection = DatabaseHelper.OpenDBConnectionEx(objConnection, ReportDataContext.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"))
             End If
             If blnConnection = True Then
-                If ADConnectionManager.BackEndDatabase = BackEnd.File Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRecordset = CreateObject("ADODB.Recordset", "")
                     blnRecordset = DatabaseHelper.OpenRecordSet(objRecordset, "Select * from [tblPowerSearchFolderSearchoption] where [TaskName]=" & DatabaseHelper.Quotes(strTaskName), objConnection, DatabaseHelper.CursorTypes.adOpenForwardOnly, DatabaseHelper.LockTypes.adLockOptimistic)
                 Else
@@ -233,13 +233,13 @@ NEXTTSHARE:
                     End If
                     ' The recordset is closed only when it opened, and the connection only when it
                     ' connected. Each uses the close call that matches its back end.
-                    If ADConnectionManager.BackEndDatabase = BackEnd.File Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         DatabaseHelper.CloseRecordset(objRecordset, True)
                     Else
                         DatabaseHelper.CloseRecordsetEx(objRecordset)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEnd.File Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     DatabaseHelper.CloseConnection(objConnection)
                 Else
                     DatabaseHelper.CloseDBConnectionEx(objConnection)

@@ -36,17 +36,17 @@ Partial Public Class frmManagerPowerSearchWizard
             cmdAddFolder.Enabled = False
             ' Only the two known backends are checked. Any other backend type skips the table
             ' check.
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MdbDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Gobj_Manager_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSSQLDatabase Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 Gobj_Manager_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
             _reportSelection.ReportKey = REPORT_ID
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MdbDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Gobj_Manager_DataHandler.CheckDb("Manager Power Search")
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSSQLDatabase Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 Gobj_Manager_DataHandler.CheckSQLDBTables("Manager Power Search")
             End If
 
@@ -61,7 +61,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
             ' IIf evaluates both branches, so DbName and SingleSQLDbName are both called whichever
             ' backend is active.
-            SSKEYVALUENAME = CStr(IIf(ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MdbDatabase, Gobj_Manager_DataHandler.DbName("Manager Power Search"), Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search")))
+            SSKEYVALUENAME = CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, Gobj_Manager_DataHandler.DbName("Manager Power Search"), Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search")))
             Call GetFolderPermBuiltinReportLevelOptions(SSKEYVALUENAME, SSUBKEY, blnIsAdmin, Gobj_Manager_DataHandler.GetTableResName("Manager Power Search"), "")
             ' Colons in the time are replaced by dots, so a time such as 14:05:09 appears as
             ' 14.05.09 in the name.

@@ -20,7 +20,7 @@ Partial Public Class frmManagerPowerSearchWizard
         Dim objADORecordset As Object = Nothing
 
         'clean the table
-        Call ReportHelpers.DeleteTableRows("tblSharedFoldersList", tmpDBName, "[ReportID] = " & ReportHelpers.Quotes(sEnumTaskName))
+        Call ReportHelpers.DeleteTableRows("tblSharedFoldersList", tmpDBName, "[ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sEnumTaskName))
 
         ' Rows for this task were deleted just above, so the inserts below replace the task's
         ' previous selection rather than adding to it.
@@ -103,9 +103,9 @@ Partial Public Class frmManagerPowerSearchWizard
             If ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.AccessDB Then
                 objADORecordset = CreateObject("ADODB.Recordset")
                 'open the recorset to read the host list
-                bStatus = ReportHelpers.OpenRecordSet(objADORecordset, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(sEnumTaskName) & " And [Enum Object Type] = " & ReportHelpers.Quotes(sObjectEnumType), objADOConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
+                bStatus = ReportHelpers.OpenRecordSet(objADORecordset, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sEnumTaskName) & " And [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sObjectEnumType), objADOConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
             ElseIf ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.SQLDB Then
-                bStatus = mGlob.OpenRecordsetEx(objADOConnection, objADORecordset, "Select * from [" & ResObject & "tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(sEnumTaskName) & " And [Enum Object Type] = " & ReportHelpers.Quotes(sObjectEnumType))
+                bStatus = mGlob.OpenRecordsetEx(objADOConnection, objADORecordset, "Select * from [" & ResObject & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sEnumTaskName) & " And [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sObjectEnumType))
             End If
             If bStatus Then
                 'collect the field value to a variable
@@ -119,7 +119,7 @@ Partial Public Class frmManagerPowerSearchWizard
                     End If
                     ' Status rows store the source as "\\" plus the bare host name. They are
                     ' looked up in tmpDBName, not through the connection opened above.
-                    SQL5 = "Select * from [" & ResObject & "tblStatus] where [Src] = " & ReportHelpers.Quotes("\\" & readcomputerfield) & "  And [ReportName] = " & ReportHelpers.Quotes(ReadReportName)
+                    SQL5 = "Select * from [" & ResObject & "tblStatus] where [Src] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & readcomputerfield) & "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReadReportName)
                     If ReportHelpers.HasData(SQL5, tmpDBName) Then
                         objADORecordset.MoveNext()
                     Else
@@ -164,7 +164,7 @@ Partial Public Class frmManagerPowerSearchWizard
         If bISGlobalGrp Then
             sWhereCls = sWhereCls + "'Global Group',"
         End If
-        If Not ReportHelpers.ISEmpty(sWhereCls) Then
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(sWhereCls) Then
             sWhereCls = VB.Left(sWhereCls, Len(sWhereCls) - 1)
         End If
 
@@ -265,9 +265,9 @@ Partial Public Class frmManagerPowerSearchWizard
                 ' A client-side cursor is needed so that RecordCount below holds the real row
                 ' count, since the array of host names is sized from it.
                 objADORecordset.CursorLocation = 3 'Client Side cursor
-                bStatus = ReportHelpers.OpenRecordSet(objADORecordset, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(sEnumTaskName) & " And [Enum Object Type] = " & ReportHelpers.Quotes("Reports-Enumeration-Shares"), objADOConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
+                bStatus = ReportHelpers.OpenRecordSet(objADORecordset, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sEnumTaskName) & " And [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("Reports-Enumeration-Shares"), objADOConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
             ElseIf ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.SQLDB Then
-                bStatus = ReportHelpers.OpenRecordsetEx_WithLocation(objADOConnection, objADORecordset, "Select * from [" & ResObject & "tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(sEnumTaskName) & " And [Enum Object Type] = " & ReportHelpers.Quotes("Reports-Enumeration-Shares"), ReportHelpers.CursorLocationEnum.adUseClient)
+                bStatus = ReportHelpers.OpenRecordsetEx_WithLocation(objADOConnection, objADORecordset, "Select * from [" & ResObject & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sEnumTaskName) & " And [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("Reports-Enumeration-Shares"), ReportHelpers.CursorLocationEnum.adUseClient)
             End If
             If bStatus Then
                 eof_Renamed = objADORecordset.EOF
@@ -457,7 +457,7 @@ Err_Renamed:
         Dim SelectedHostName As String = BuildHostListForEnum(sSelectedDomains)
         ' The host list is placed right after IN, so it must be a parenthesized list. When it is
         ' empty, no query runs.
-        If Not ReportHelpers.ISEmpty(SelectedHostName) Then
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(SelectedHostName) Then
             'open the connection
             If ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.AccessDB Then
                 objADOConnection = CreateObject("ADODB.Connection")

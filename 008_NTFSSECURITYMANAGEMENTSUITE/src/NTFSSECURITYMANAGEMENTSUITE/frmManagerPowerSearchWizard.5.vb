@@ -392,7 +392,7 @@ Partial Public Class frmManagerPowerSearchWizard
         Global.My.Forms.MainForm.dlgOpenFile.Filter = "Text And CSV Documents (*.txt,*.csv)| *.txt;*.csv"
         If Global.My.Forms.MainForm.dlgOpenFile.ShowDialog = Windows.Forms.DialogResult.OK Then
             _currentReportPath = Global.My.Forms.MainForm.dlgOpenFile.FileName
-            If ReportHelpers.ISEmpty(_currentReportPath) = False Then
+            If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(_currentReportPath) = False Then
                 mobjProcessingDialog = New ProgressDialogController()
                 mobjProcessingDialog.DialogCaption = "Importing..."
                 mobjProcessingDialog.DataCollectorObject = Me
@@ -419,7 +419,7 @@ ErrorHandler:
         Dim strFolderPath As String = ""
         Dim strLine As String = ""
         lstFailedComputers = New List(Of String)()
-        If Not ReportHelpers.ISEmpty(strFilePathName) Then
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilePathName) Then
             Cursor.Current = Cursors.WaitCursor
             intFileHandle = CShort(FreeFile())
             FileOpen(intFileHandle, strFilePathName, OpenMode.Input)
@@ -445,10 +445,10 @@ ErrorHandler:
                         Dim objErrorInfo As Object = Nothing
                         Dim strErrorMessage As String = String.Empty
                         If Not mGlob.GB_FullVersion Then
-                            If ReportHelpers.GetComputerNameFromUncPath(strFolderPath, strComputerName) Then
+                            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strFolderPath, strComputerName) Then
                                 If Not lstFailedComputers.Contains(strComputerName) Then
-                                    If ReportHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomainName, strDomainInfo, objErrorInfo) Then
-                                        If ReportHelpers.ISEmpty(strDomainName) Then
+                                    If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomainName, strDomainInfo, objErrorInfo) Then
+                                        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomainName) Then
                                             MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap)
                                             ' Exit For abandons only the remaining entries of the
                                             ' current field; the Do loop goes on with the next
@@ -471,10 +471,10 @@ ErrorHandler:
                                 End If
                             End If
                         End If
-                        If ReportHelpers.GetComputerNameFromUncPath(strFolderPath, strComputerName) Then
+                        If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strFolderPath, strComputerName) Then
                             If Not lstFailedComputers.Contains(strComputerName) Then
-                                If ReportHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomainName, strDomainInfo, objErrorInfo) Then
-                                    If ReportHelpers.ISEmpty(strDomainName) Then
+                                If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomainName, strDomainInfo, objErrorInfo) Then
+                                    If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomainName) Then
                                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap)
                                         Exit For
                                     End If
@@ -494,7 +494,7 @@ ErrorHandler:
                         ' empty. The entry is then still added with an empty domain tag, as long
                         ' as the path exists.
                         If Not lstFailedComputers.Contains(strComputerName) Then
-                            If Not ReportHelpers.ISEmpty(strDomainName) And Not ReportHelpers.ISEmpty(strDomainInfo) Then
+                            If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomainName) And Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomainInfo) Then
                                 Dim strItemDomain As String = String.Empty
                                 ' The row tag is "D", then the domain, a backslash and the domain
                                 ' info, so "CORP" and "x" give "DCORP\x".
@@ -560,9 +560,9 @@ ErrorHandler:
         If blnConnected Then
             If ADConnectionManager.BackEndDatabase = 0 Then
                 objRecordset = CreateObject("ADODB.Recordset")
-                blnRecordsetOpened = ReportHelpers.OpenRecordSet(objRecordset, "Select * from tblHostsListForObjectEnum where [TaskName] = " & ReportHelpers.Quotes(strTaskName), objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
+                blnRecordsetOpened = ReportHelpers.OpenRecordSet(objRecordset, "Select * from tblHostsListForObjectEnum where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName), objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                blnRecordsetOpened = mGlob.OpenRecordsetEx(objConnection, objRecordset, "Select * from [" & strTablePrefix & "tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                blnRecordsetOpened = mGlob.OpenRecordsetEx(objConnection, objRecordset, "Select * from [" & strTablePrefix & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             End If
             If blnRecordsetOpened Then
                 Do While Not objRecordset.eof
@@ -570,7 +570,7 @@ ErrorHandler:
                     strHostName = CStr(objRecordset("Host Name").value)
                     ' New names are appended to the caller's list; empty names and names already
                     ' present are skipped.
-                    If Not ReportHelpers.ISEmpty(strHostName) AndAlso Not lstHostNames.Contains(strHostName) Then
+                    If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strHostName) AndAlso Not lstHostNames.Contains(strHostName) Then
                         lstHostNames.Add(strHostName)
                     End If
                     objRecordset.MoveNext()
@@ -618,7 +618,7 @@ ErrorHandler:
                 Else
                     strHost = Mid(strEntry, 2)
                 End If
-                strSql = "Select * from [" & strTablePrefix & "tblStatus]where [Src] = " & ReportHelpers.Quotes("\\" & strHost) & "  And [ReportName] = " & ReportHelpers.Quotes(strReportTitle)
+                strSql = "Select * from [" & strTablePrefix & "tblStatus]where [Src] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strHost) & "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportTitle)
                 If Not ReportHelpers.HasData(strSql, strDatabase) Then
                     blnFound = True
                     Exit For

@@ -130,9 +130,9 @@ Partial Public Class frmManagerPowerSearchWizard
 
                 If ADConnectionManager.BackEndDatabase = BE.msAccess Then
                     objRs = CreateObject("ADODB.Recordset")
-                    recordsetStatus = ReportHelpers.OpenRecordSet(objRs, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(TaskName), objConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
+                    recordsetStatus = ReportHelpers.OpenRecordSet(objRs, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(TaskName), objConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
                 ElseIf ADConnectionManager.BackEndDatabase = BE.msSQL Then
-                    recordsetStatus = mGlob.OpenRecordsetEx(objConn, objRs, "Select * from [" & strResName & "tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(TaskName))
+                    recordsetStatus = mGlob.OpenRecordsetEx(objConn, objRs, "Select * from [" & strResName & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(TaskName))
                 End If
 
                 If recordsetStatus Then
@@ -146,7 +146,7 @@ Partial Public Class frmManagerPowerSearchWizard
                             strServer = Mid(strServer, InStr(strServer, "\") + 1)
                         End If
 
-                        strServerList = strServerList & ReportHelpers.Quotes("\\" & strServer) & ","
+                        strServerList = strServerList & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServer) & ","
                         objRs.MoveNext()
                     Loop
                     If ADConnectionManager.BackEndDatabase = BE.msAccess Then
@@ -188,7 +188,7 @@ Partial Public Class frmManagerPowerSearchWizard
         blnHideIdenticalPermissions = False
 
         'Need to open connection if any of the condition is true
-        If ReportHelpers.ISEmpty(strReportID) = False Or ReportHelpers.ISEmpty(strTaskName) = False Then
+        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strReportID) = False Or NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strTaskName) = False Then
 
             If ADConnectionManager.BackEndDatabase = BE.msAccess Then
                 objDbConn = CreateObject("ADODB.Connection")
@@ -204,15 +204,15 @@ Partial Public Class frmManagerPowerSearchWizard
                 Dim strCriteria As String = Nothing
                 Dim strSQLString As String = "SELECT * FROM [" & strResName & "tblFolderPermReportLevelOptions] "
 
-                If ReportHelpers.ISEmpty(strReportID) = False Then
-                    strCriteria = "WHERE [ReportID] = " & ReportHelpers.Quotes(strReportID)
+                If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strReportID) = False Then
+                    strCriteria = "WHERE [ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID)
                 End If
 
-                If ReportHelpers.ISEmpty(strTaskName) = False Then
-                    If ReportHelpers.ISEmpty(strCriteria) = False Then
-                        strCriteria = strCriteria & " AND [TaskName] = " & ReportHelpers.Quotes(strTaskName)
+                If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strTaskName) = False Then
+                    If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strCriteria) = False Then
+                        strCriteria = strCriteria & " AND [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName)
                     Else
-                        strCriteria = " WHERE [TaskName] = " & ReportHelpers.Quotes(strTaskName)
+                        strCriteria = " WHERE [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName)
                     End If
                 End If
 
@@ -326,7 +326,7 @@ L1:
 
                                     Dim strScanProfileType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum
                                     If Not ReportHelpers.GetScanProfileType(strDomainEnumMode, strScanProfileType) Then
-                                        MsgBox("Unable to retrive profile type for " & ReportHelpers.Quotes(strDomainEnumMode) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, GStr_MsgCap)
+                                        MsgBox("Unable to retrive profile type for " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strDomainEnumMode) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, GStr_MsgCap)
                                         Exit Sub
                                     End If
 

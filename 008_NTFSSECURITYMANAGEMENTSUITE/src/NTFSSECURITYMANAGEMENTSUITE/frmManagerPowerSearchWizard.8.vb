@@ -44,12 +44,12 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                 objConn = CreateObject("ADODB.Connection")
                 ' The task's existing rows are deleted before the new ones are added, so saving
                 ' again replaces the list instead of adding duplicates.
-                Call ReportHelpers.DeleteTableRows("tblSharedFoldersList", pstrDBFullPath, "[TaskName] = " & ReportHelpers.Quotes(pstrTaskName))
+                Call ReportHelpers.DeleteTableRows("tblSharedFoldersList", pstrDBFullPath, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(pstrTaskName))
                 blnOpended = ReportHelpers.OpenConnection(objConn, pstrDBFullPath)
-            ElseIf ADConnectionManager.BackEndDatabase = DBType.SQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' On SQL Server the table name carries the strSource prefix, e.g. "X" gives
                 ' [XtblSharedFoldersList].
-                Call ReportHelpers.ZapSQLTable("[" & strSourceTableName & "tblSharedFoldersList]", pstrDBFullPath, "[TaskName] = " & ReportHelpers.Quotes(pstrTaskName))
+                Call ReportHelpers.ZapSQLTable("[" & strSourceTableName & "tblSharedFoldersList]", pstrDBFullPath, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(pstrTaskName))
                 blnOpended = ReportHelpers.OpenDBConnectionEx(objConn, pstrDBFullPath)
             End If
             If blnOpended Then
@@ -58,7 +58,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                     ' "where 1=2" matches no rows, so the recordset is opened only for its columns
                     ' and is used just for AddNew.
                     pblnSuccess = ReportHelpers.OpenRecordSet(objInnerDict, "Select * from [tblSharedFoldersList] where 1=2", objConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = DBType.SQL Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     pblnSuccess = OpenRecordsetEx(objConn, objInnerDict, "Select * from [" & strSourceTableName & "tblSharedFoldersList] where 1=2")
                 End If
                 If pblnSuccess Then
@@ -140,17 +140,17 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
             Dim strShowExactPermissions As String
             Dim strIncludeFiles As String
             Dim strHideidentical As String
-            If Not ReportHelpers.ISEmpty(strDBFullPath) And Not ReportHelpers.ISEmpty(strReportID) Then
+            If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDBFullPath) And Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strReportID) Then
                 If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
                     ' The delete runs before the insert so that each task keeps at most one
                     ' options row from this method.
-                    Call ReportHelpers.DeleteTableRows("[tblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                    Call ReportHelpers.DeleteTableRows("[tblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
                     objConn = CreateObject("ADODB.Connection")
                     blnOpended = ReportHelpers.OpenConnection(objConn, strDBFullPath)
                 Else
                     ' On SQL Server the table name has a fixed ManagerPowerSearch prefix, unlike
                     ' the prefix passed in to SaveSharedFoldersList.
-                    Call ReportHelpers.ZapSQLTable("[ManagerPowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                    Call ReportHelpers.ZapSQLTable("[ManagerPowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
                     blnOpended = ReportHelpers.OpenDBConnectionEx(objConn, strDBFullPath)
                 End If
 
@@ -230,15 +230,15 @@ L1:
                 If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
                     objConn = CreateObject("ADODB.Connection")
                     blnOpended = ReportHelpers.OpenConnection(objConn, Gobj_Manager_DataHandler.DbName("Manager Power Search"))
-                    strSQLString = "Update [tblHostsListForObjectEnum] Set [TaskName]=" & ReportHelpers.Quotes(strNewTaskName) & "where [TaskName]=" _
-                                         & ReportHelpers.Quotes(_lastFolderPath)
-                ElseIf ADConnectionManager.BackEndDatabase = DBType.SQL Then
+                    strSQLString = "Update [tblHostsListForObjectEnum] Set [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strNewTaskName) & "where [TaskName]=" _
+                                         & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_lastFolderPath)
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     blnOpended = ReportHelpers.OpenDBConnectionEx(objConn, Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"))
                     ' On SQL Server the table name is prefixed with the resource name returned for
                     ' "Manager Power Search".
                     strSourceTableName = Gobj_Manager_DataHandler.GetTableResName("Manager Power Search")
-                    strSQLString = "Update [" & strSourceTableName & "tblHostsListForObjectEnum] Set [TaskName]=" & ReportHelpers.Quotes(strNewTaskName) & "where [TaskName]=" _
-                                         & ReportHelpers.Quotes(_lastFolderPath)
+                    strSQLString = "Update [" & strSourceTableName & "tblHostsListForObjectEnum] Set [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strNewTaskName) & "where [TaskName]=" _
+                                         & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_lastFolderPath)
                 End If
 
                 If blnOpended Then
@@ -272,20 +272,20 @@ L1:
                 If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
                     objConn = CreateObject("ADODB.Connection")
                     blnOpended = ReportHelpers.OpenConnection(objConn, Gobj_Manager_DataHandler.DbName("Manager Power Search"))
-                ElseIf ADConnectionManager.BackEndDatabase = DBType.SQL Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     blnOpended = ReportHelpers.OpenDBConnectionEx(objConn, Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"))
                 End If
 
                 If blnOpended Then
 
-                    strSQLString = "Update [tblHostsListForObjectEnum] Set [TaskName]=" & ReportHelpers.Quotes(strNewTaskName) & "where [TaskName]=" _
-                                         & ReportHelpers.Quotes(_lastFolderPath)
+                    strSQLString = "Update [tblHostsListForObjectEnum] Set [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strNewTaskName) & "where [TaskName]=" _
+                                         & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_lastFolderPath)
 
                     If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
                         objReader = CreateObject("ADODB.Recordset")
-                        blnSuccess = ReportHelpers.OpenRecordSet(objReader, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & ReportHelpers.Quotes(_lastFolderPath), objConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-                    ElseIf ADConnectionManager.BackEndDatabase = DBType.SQL Then
-                        blnSuccess = OpenRecordsetEx(objConn, objReader, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & ReportHelpers.Quotes(_lastFolderPath))
+                        blnSuccess = ReportHelpers.OpenRecordSet(objReader, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_lastFolderPath), objConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+                        blnSuccess = OpenRecordsetEx(objConn, objReader, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_lastFolderPath))
                     End If
 
                     If blnSuccess Then
@@ -329,15 +329,15 @@ L1:
                 If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
                     objConn = CreateObject("ADODB.Connection")
                     blnOpended = ReportHelpers.OpenConnection(objConn, Gobj_Manager_DataHandler.DbName("Manager Power Search"))
-                    strSQLString = "Update [tblReportHostInputSettings] Set [TaskName]=" & ReportHelpers.Quotes(strNewTaskName) & "where [TaskName]=" _
-                                         & ReportHelpers.Quotes(_lastFolderPath)
-                ElseIf ADConnectionManager.BackEndDatabase = DBType.SQL Then
+                    strSQLString = "Update [tblReportHostInputSettings] Set [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strNewTaskName) & "where [TaskName]=" _
+                                         & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_lastFolderPath)
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     blnOpended = ReportHelpers.OpenDBConnectionEx(objConn, Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"))
                     ' On SQL Server the table name is prefixed with the resource name for "Manager
                     ' Power Search", in the same way as the hosts-list rename.
                     strSourceTableName = Gobj_Manager_DataHandler.GetTableResName("Manager Power Search")
-                    strSQLString = "Update [" & strSourceTableName & "tblReportHostInputSettings] Set [TaskName]=" & ReportHelpers.Quotes(strNewTaskName) & "where [TaskName]=" _
-                                         & ReportHelpers.Quotes(_lastFolderPath)
+                    strSQLString = "Update [" & strSourceTableName & "tblReportHostInputSettings] Set [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strNewTaskName) & "where [TaskName]=" _
+                                         & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_lastFolderPath)
                 End If
 
                 If blnOpended Then
@@ -368,16 +368,16 @@ L1:
                 If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
                     objConn = CreateObject("ADODB.Connection")
                     blnOpended = ReportHelpers.OpenConnection(objConn, Gobj_Manager_DataHandler.DbName("Manager Power Search"))
-                ElseIf ADConnectionManager.BackEndDatabase = DBType.SQL Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     blnOpended = ReportHelpers.OpenDBConnectionEx(objConn, Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"))
                 End If
 
                 If blnOpended Then
                     If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
                         objReader = CreateObject("ADODB.Recordset")
-                        blnSuccess = ReportHelpers.OpenRecordSet(objReader, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & ReportHelpers.Quotes(_lastFolderPath), objConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-                    ElseIf ADConnectionManager.BackEndDatabase = DBType.SQL Then
-                        blnSuccess = OpenRecordsetEx(objConn, objReader, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & ReportHelpers.Quotes(_lastFolderPath))
+                        blnSuccess = ReportHelpers.OpenRecordSet(objReader, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_lastFolderPath), objConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+                        blnSuccess = OpenRecordsetEx(objConn, objReader, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_lastFolderPath))
                     End If
 
                     If blnSuccess Then

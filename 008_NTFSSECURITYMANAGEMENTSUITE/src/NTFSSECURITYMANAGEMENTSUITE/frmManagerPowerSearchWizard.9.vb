@@ -22,18 +22,18 @@ Partial Public Class frmManagerPowerSearchWizard
         Try
             ' Each back end uses its own table name. Access uses the plain name and SQL Server
             ' uses a "ManagerPowerSearch" prefix.
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 ' The delete runs before the connection is opened. If the open below fails, the
                 ' earlier rows are already gone and nothing replaces them.
-                ReportHelpers.DeleteTableRows("tblSelectedAceTypes", StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.DeleteTableRows("tblSelectedAceTypes", StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
                 cnSaveSelectedAceList = CreateObject("ADODB.Connection")
 
                 bIsConOpen = ReportHelpers.OpenConnection(cnSaveSelectedAceList, StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"))
             Else
 
-                ReportHelpers.ZapSQLTable("[ManagerPowerSearchtblSelectedAceTypes]", StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.ZapSQLTable("[ManagerPowerSearchtblSelectedAceTypes]", StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
                 bIsConOpen = ReportHelpers.OpenDBConnectionEx(cnSaveSelectedAceList, StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"))
             End If
@@ -41,7 +41,7 @@ Partial Public Class frmManagerPowerSearchWizard
             ' When the connection did not open, no rows are written and nothing is closed here.
             If bIsConOpen Then
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     rsSaveSelectedAceList = CreateObject("ADODB.Recordset")
 
@@ -75,7 +75,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
                     ' The recordset is closed before its connection. The close helper must match
                     ' the back end that opened it.
-                    If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                         ReportHelpers.CloseRecordset(rsSaveSelectedAceList, True)
 
@@ -86,7 +86,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     ReportHelpers.CloseConnection(cnSaveSelectedAceList)
                 Else
@@ -116,11 +116,11 @@ Partial Public Class frmManagerPowerSearchWizard
         Dim strSelectedType As String
         Try
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 ' Earlier rows are removed before the connection opens. A failed open leaves the
                 ' task with no basic permissions saved.
-                ReportHelpers.DeleteTableRows("tblSelectedBasicPermissions", StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.DeleteTableRows("tblSelectedBasicPermissions", StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
                 cnSaveBasicPermissions = CreateObject("ADODB.Connection")
 
@@ -128,14 +128,14 @@ Partial Public Class frmManagerPowerSearchWizard
             Else
 
 
-                ReportHelpers.ZapSQLTable("[ManagerPowerSearchtblSelectedBasicPermissions]", StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.ZapSQLTable("[ManagerPowerSearchtblSelectedBasicPermissions]", StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
                 bIsConOpen = ReportHelpers.OpenDBConnectionEx(cnSaveBasicPermissions, StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"))
             End If
 
             If bIsConOpen Then
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     rsSaveBasicPermissions = CreateObject("ADODB.Recordset")
 
@@ -163,7 +163,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
                     Next
 
-                    If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                         ReportHelpers.CloseRecordset(rsSaveBasicPermissions, True)
                     Else
@@ -173,7 +173,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     ReportHelpers.CloseConnection(cnSaveBasicPermissions)
                 Else
@@ -199,10 +199,10 @@ Partial Public Class frmManagerPowerSearchWizard
         Dim strSelectedType As String
         Try
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' Earlier rows are removed before the connection opens. A failed open leaves the
                 ' task with no advanced permissions saved.
-                ReportHelpers.DeleteTableRows("tblSelectedAdvancedPermissions", StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.DeleteTableRows("tblSelectedAdvancedPermissions", StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
                 cnSaveAdvancedPermissions = CreateObject("ADODB.Connection")
 
@@ -210,14 +210,14 @@ Partial Public Class frmManagerPowerSearchWizard
             Else
 
 
-                ReportHelpers.ZapSQLTable("[ManagerPowerSearchtblSelectedAdvancedPermissions]", StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.ZapSQLTable("[ManagerPowerSearchtblSelectedAdvancedPermissions]", StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
                 bIsConOpen = ReportHelpers.OpenDBConnectionEx(cnSaveAdvancedPermissions, StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"))
             End If
 
             If bIsConOpen Then
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     rsSaveAdvancedPermissions = CreateObject("ADODB.Recordset")
 
@@ -244,7 +244,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
                     Next
 
-                    If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                         ReportHelpers.CloseRecordset(rsSaveAdvancedPermissions, True)
                     Else
@@ -254,7 +254,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     ReportHelpers.CloseConnection(cnSaveAdvancedPermissions)
                 Else
@@ -280,25 +280,25 @@ Partial Public Class frmManagerPowerSearchWizard
         Dim strSelectedType As String
         Try
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 ' Earlier rows are removed before the connection opens. A failed open leaves the
                 ' task with no common permissions saved.
-                ReportHelpers.DeleteTableRows("tblSelectedCommonPermissions", StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.DeleteTableRows("tblSelectedCommonPermissions", StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
                 cnSaveCommonPermissions = CreateObject("ADODB.Connection")
 
                 bIsConOpen = ReportHelpers.OpenConnection(cnSaveCommonPermissions, StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"))
             Else
 
-                ReportHelpers.ZapSQLTable("[ManagerPowerSearchtblSelectedCommonPermissions]", StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.ZapSQLTable("[ManagerPowerSearchtblSelectedCommonPermissions]", StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
                 bIsConOpen = ReportHelpers.OpenDBConnectionEx(cnSaveCommonPermissions, StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"))
             End If
 
             If bIsConOpen Then
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     rsSaveCommonPermissions = CreateObject("ADODB.Recordset")
 
@@ -325,7 +325,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
                     Next
 
-                    If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                         ReportHelpers.CloseRecordset(rsSaveCommonPermissions, True)
                     Else
@@ -335,7 +335,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     ReportHelpers.CloseConnection(cnSaveCommonPermissions)
                 Else
@@ -362,25 +362,25 @@ Partial Public Class frmManagerPowerSearchWizard
         Dim CString As String
         Try
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 ' All earlier match strings for the task are deleted, both start and end. Saving
                 ' two empty lists therefore clears them.
-                ReportHelpers.DeleteTableRows("tblPowerSearchFolderSearchoption", StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.DeleteTableRows("tblPowerSearchFolderSearchoption", StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
                 cnSaveFolderSearchoption = CreateObject("ADODB.Connection")
 
                 bIsConOpen = ReportHelpers.OpenConnection(cnSaveFolderSearchoption, StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"))
             Else
 
-                ReportHelpers.ZapSQLTable("[ManagerPowerSearchtblPowerSearchFolderSearchoption]", StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.ZapSQLTable("[ManagerPowerSearchtblPowerSearchFolderSearchoption]", StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
                 bIsConOpen = ReportHelpers.OpenDBConnectionEx(cnSaveFolderSearchoption, StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"))
             End If
 
             If bIsConOpen Then
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     rsSaveFolderSearchoption = CreateObject("ADODB.Recordset")
 
@@ -427,7 +427,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
                     ' The recordset is closed before the connection, with the helper that matches
                     ' the back end.
-                    If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                         ReportHelpers.CloseRecordset(rsSaveFolderSearchoption, True)
                     Else
@@ -437,7 +437,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     ReportHelpers.CloseConnection(cnSaveFolderSearchoption)
                 Else
@@ -462,25 +462,25 @@ Partial Public Class frmManagerPowerSearchWizard
         Dim bIsRecordsetOpen As Boolean = False
         Try
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 ' The delete runs before the connection opens. If the open fails, the task is left
                 ' with no report row.
-                ReportHelpers.DeleteTableRows("tblSearchReports", StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.DeleteTableRows("tblSearchReports", StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
                 cnSaveReportDetails = CreateObject("ADODB.Connection")
 
                 bIsConOpen = ReportHelpers.OpenConnection(cnSaveReportDetails, StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"))
             Else
 
-                ReportHelpers.ZapSQLTable("[ManagerPowerSearchtblSearchReports]", StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.ZapSQLTable("[ManagerPowerSearchtblSearchReports]", StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
                 bIsConOpen = ReportHelpers.OpenDBConnectionEx(cnSaveReportDetails, StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"))
             End If
 
             If bIsConOpen Then
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     rsSaveReportDetails = CreateObject("ADODB.Recordset")
 
@@ -521,7 +521,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
                     ' The recordset is closed before the connection, with the helper that matches
                     ' the back end.
-                    If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                         ReportHelpers.CloseRecordset(rsSaveReportDetails, True)
                     Else
@@ -531,7 +531,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     ReportHelpers.CloseConnection(cnSaveReportDetails)
                 Else

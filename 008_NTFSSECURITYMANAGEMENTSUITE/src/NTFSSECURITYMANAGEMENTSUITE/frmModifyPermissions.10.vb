@@ -57,7 +57,7 @@ Partial Public Class frmModifyPermissions
         Dim strMasterfolderPath As String
         Dim objDomainSetting As Object
         strImportString = ""
-        If ReportHelpers.ISEmpty(strFilePathName) = False Then
+        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilePathName) = False Then
             Cursor.Current = Cursors.WaitCursor
             shrtFornum = FreeFile()
             FileOpen(shrtFornum, strFilePathName, OpenMode.Input)
@@ -80,11 +80,11 @@ Partial Public Class frmModifyPermissions
                     strDomainname = String.Empty
                     strMasterfolderPath = String.Empty
                     objDomainSetting = Nothing
-                    ReportHelpers.GetComputerNameFromUncPath(strImportString, StrDnsm)
-                    ReportHelpers.GetComputerDomainName(StrDnsm, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomainname, strMasterfolderPath, objDomainSetting)
+                    NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strImportString, StrDnsm)
+                    NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(StrDnsm, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomainname, strMasterfolderPath, objDomainSetting)
                     ' Entries whose domain or master folder path cannot be resolved are skipped
                     ' without a message.
-                    If Not ReportHelpers.ISEmpty(strDomainname) And Not ReportHelpers.ISEmpty(strMasterfolderPath) Then
+                    If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomainname) And Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strMasterfolderPath) Then
                         If Directory.Exists(strImportString) Then
                             AddCustomFolderNode(FolderTree, strImportString)
                             ' The result becomes True once any entry is added, so a file that

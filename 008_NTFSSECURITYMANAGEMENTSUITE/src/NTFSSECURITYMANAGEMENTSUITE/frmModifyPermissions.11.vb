@@ -283,7 +283,7 @@ Partial Public Class frmModifyPermissions
             ' flag remembers whether it was SQLite, so the Finally block can restore it even when
             ' an exception leaves the Try early.
             If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.SqliteDb Then gvssBackEndDatabase = True
-            ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.AccessDb
+            ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
             BRSelectionInfoObject = New PermissionManagerinfo()
             ' The selected path is captured before the wizard runs, because it is used afterwards
             ' to reload that path and its account grids.
@@ -413,7 +413,7 @@ loc_EvalBypass:
             ' Same back-end swap as in the grant handler. SQLite is restored in Finally only if it
             ' was the setting on entry.
             If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.SqliteDb Then gvssBackEndDatabase = True
-            ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.AccessDb
+            ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
 
             If ADConnectionManager.EnumerationMode = ADConnectionManager.ComputerEnumerationMode.ADS Then
                 Dim strserver As String = ""
@@ -449,7 +449,7 @@ loc_EvalBypass:
             ' This refresh does the same reset as the others, but runs it against the Access back
             ' end and restores SQLite afterwards if it was set on entry.
             If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.SqliteDb Then gvssBackEndDatabase = True
-            ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.AccessDb
+            ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
             ' The tree is cleared and the selection-based controls are disabled before
             ' LoadAccounts and ResetView rebuild the view.
             Me.FolderTree.Nodes.Clear()

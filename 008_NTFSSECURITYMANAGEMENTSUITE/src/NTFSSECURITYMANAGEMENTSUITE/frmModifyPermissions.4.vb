@@ -28,7 +28,7 @@ Partial Public Class frmModifyPermissions
         reportName = Mid(reportId, InStr(reportId, "-") + 1)
         If serverList.Count > 0 Then
             ' Access tables are named without the database prefix.
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 databasePrefix = String.Empty
             End If
             For Each serverEntry As String In serverList
@@ -43,7 +43,7 @@ Partial Public Class frmModifyPermissions
                 End If
 
                 sQueryString = "Select * from [" & databasePrefix & "tblStatus]where [Src] = " & _
-             ReportHelpers.Quotes("\\" & serverName) & "  And [ReportName] = " & ReportHelpers.Quotes(reportName)
+             NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & serverName) & "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(reportName)
 
                 ' Returns True at the first server with no status row. An empty list returns
                 ' False.
@@ -449,10 +449,10 @@ Partial Public Class frmModifyPermissions
 
         Try
             Dim CollectionName As String
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.SQLServerDatabase Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 bln_notrestrict = True
             End If
-            NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccessDatabase
+            NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
             CollectionName = String.Empty
 
             StrObjectpath = shareEnum.Shares(0).sharepath
@@ -597,7 +597,7 @@ Partial Public Class frmModifyPermissions
 
         Finally
             If bln_notrestrict Then
-                NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.SQLServerDatabase
+                NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
             End If
         End Try
 

@@ -529,11 +529,11 @@ Partial Public Class frmModifyPermissions
                 Exit Sub
             End If
         Else
-            ReportHelpers.GetComputerNameFromUncPath(FilePath, RetComputer)
-            ReportHelpers.GetComputerDomainName(RetComputer, Nothing, Nothing, True, Me.Handle.ToInt32, pstrDCName, pstrDomain, bytToken)
+            NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(FilePath, RetComputer)
+            NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(RetComputer, Nothing, Nothing, True, Me.Handle.ToInt32, pstrDCName, pstrDomain, bytToken)
             ' The folder is added only when both a DC name and a domain were resolved for the
             ' path's computer. Otherwise nothing is added and no message is shown.
-            If ReportHelpers.ISEmpty(pstrDCName) = False And ReportHelpers.ISEmpty(pstrDomain) = False Then
+            If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(pstrDCName) = False And NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(pstrDomain) = False Then
                 If IO.Directory.Exists(FilePath) Then
                     AddCustomFolderNode(FolderTree, FilePath)
                 ElseIf IO.File.Exists(FilePath) Then

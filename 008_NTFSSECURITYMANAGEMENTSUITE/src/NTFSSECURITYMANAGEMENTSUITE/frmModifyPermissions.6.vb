@@ -215,9 +215,9 @@ Partial Public Class frmModifyPermissions
 
                 ' Grids load only when the computer name parses, the domain lookup succeeds and it
                 ' returns a non-empty user name. Otherwise the view stays reset.
-                If (ReportHelpers.GetComputerNameFromUncPath(SelectedUncPath, strComputerName)) Then
-                    If (ReportHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, strUserName, strDomainname, lngtemp)) Then
-                        If (Not ReportHelpers.ISEmpty(strUserName)) Then
+                If (NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(SelectedUncPath, strComputerName)) Then
+                    If (NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, strUserName, strDomainname, lngtemp)) Then
+                        If (Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strUserName)) Then
                             statusupdater.StartProcess(Nothing, "EnumerateAccounts", Nothing)
                             ' IsErrorFreeStatus is read after the account enumeration, so it
                             ' reflects that run.
@@ -259,9 +259,9 @@ Partial Public Class frmModifyPermissions
                 SelectedUncPath = trvSelectedNode.Name
                 LastSelectedPath = SelectedUncPath
 
-                If (ReportHelpers.GetComputerNameFromUncPath(SelectedUncPath, strComputerName)) Then
-                    If (ReportHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, strUserName, strDomainname, lngtemp)) Then
-                        If (Not ReportHelpers.ISEmpty(strUserName)) Then
+                If (NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(SelectedUncPath, strComputerName)) Then
+                    If (NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, strUserName, strDomainname, lngtemp)) Then
+                        If (Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strUserName)) Then
                             statusupdater.StartProcess(Nothing, "EnumerateAccounts", Nothing)
                             If (Me.IsErrorFreeStatus) Then
 
@@ -301,9 +301,9 @@ Partial Public Class frmModifyPermissions
                 SelectedUncPath = trvSelectedNode.Text
                 LastSelectedPath = SelectedUncPath
 
-                If (ReportHelpers.GetComputerNameFromUncPath(SelectedUncPath, strComputerName)) Then
-                    If (ReportHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, strUserName, strDomainname, lngtemp)) Then
-                        If (Not ReportHelpers.ISEmpty(strUserName)) Then
+                If (NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(SelectedUncPath, strComputerName)) Then
+                    If (NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, strUserName, strDomainname, lngtemp)) Then
+                        If (Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strUserName)) Then
                             statusupdater.StartProcess(Nothing, "EnumerateAccounts", Nothing)
                             If Me.IsErrorFreeStatus Then
 

@@ -57,7 +57,7 @@ Partial Public Class frmModifyPermissions
             Dim DomainController As Object = Nothing
             Dim UserName As String = ""
             Try
-                If ADConnectionManager.BackEndDatabase = DatabaseType.SQLSERVER Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     bool_backendcheck = True
                 End If
                 ' The back end is forced to the XML document store for the whole handler. The
@@ -285,13 +285,13 @@ Partial Public Class frmModifyPermissions
                 MainPanel.Refresh()
 
                 If bool_backendcheck Then
-                    ADConnectionManager.BackEndDatabase = DatabaseType.SQLSERVER
+                    ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
                 End If
             Catch ex As Exception
                 WriteToLog(Err.Number, Err.Description, MODULE_NAME, "tvwEnterprise_Keypress")
             Finally
                 If bool_backendcheck Then
-                    ADConnectionManager.BackEndDatabase = DatabaseType.SQLSERVER
+                    ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
                 End If
             End Try
 

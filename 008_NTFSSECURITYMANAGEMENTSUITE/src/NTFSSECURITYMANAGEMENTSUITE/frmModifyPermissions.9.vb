@@ -514,13 +514,13 @@ Partial Public Class frmModifyPermissions
                 End If
             Else
 
-                Call ReportHelpers.GetComputerNameFromUncPath(CustomPath, computerName)
+                Call NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(CustomPath, computerName)
 
-                Call ReportHelpers.GetComputerDomainName(computerName, Nothing, Nothing, True, Handle.ToInt32, domainname, dn, adspath)
+                Call NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(computerName, Nothing, Nothing, True, Handle.ToInt32, domainname, dn, adspath)
                 ' A folder is added only when both the domain name and the distinguished name were
                 ' found and the path exists as a folder or file. If either lookup result is empty,
                 ' nothing is added and no message is shown.
-                If Not ReportHelpers.ISEmpty(domainname) And Not ReportHelpers.ISEmpty(dn) Then
+                If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(domainname) And Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(dn) Then
                     If Directory.Exists(CustomPath) = True Then
                         AddCustomFolderNode(FolderTree, CustomPath)
 
@@ -579,7 +579,7 @@ Partial Public Class frmModifyPermissions
         If (MainForm.dlgOpenFile.ShowDialog = DialogResult.OK) Then
             _importFilePath = MainForm.dlgOpenFile.FileName
         End If
-        If Not ReportHelpers.ISEmpty(_importFilePath) Then
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(_importFilePath) Then
 
 
             mobjupdateDialog = New ProgressDialogController

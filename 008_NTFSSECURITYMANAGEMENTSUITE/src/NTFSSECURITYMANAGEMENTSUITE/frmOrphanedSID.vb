@@ -192,7 +192,7 @@ Public Class frmOrphanedSID
             For Each permision In oRule
                 computerName = ""
                 strSID = ""
-                NtfsSecurityReports.ReportHelpers.GetComputerNameFromUncPath(sFolderPath, computerName)
+                NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(sFolderPath, computerName)
                 sidrule = CType(permision.IdentityReference, SecurityIdentifier)
                 TranslateAccountSid(sidrule, computerName, strSID, " ")
                 ' Only the exact text "Unknown Account" counts as orphaned.

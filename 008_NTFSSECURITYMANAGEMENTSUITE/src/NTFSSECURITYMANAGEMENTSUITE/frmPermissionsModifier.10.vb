@@ -608,7 +608,7 @@ Partial Public Class frmPermissionsModifier
 
         strCurAFolder = strExtractCurrentItemValue
         Dim strComputerName As String = ""
-        NtfsSecurityReports.ReportHelpers.GetComputerNameFromUncPath(strCurAFolder, strComputerName)
+        NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strCurAFolder, strComputerName)
         ' The owner is read as a SID and translated together with the computer name parsed from
         ' the UNC path.
         OSid = CType(ACL.GetOwner(GetType(SecurityIdentifier)), SecurityIdentifier)

@@ -160,7 +160,7 @@ Partial Public Class frmPermissionsModifier
                     End If
                     ' For example, servers "CORP\FS01" and "FS02" give Quotes("\\FS01") & "," &
                     ' Quotes("\\FS02") & ",". The trailing comma is cut below.
-                    strShareNames = strShareNames & ReportHelpers.Quotes("\\" + strServerName) & ","
+                    strShareNames = strShareNames & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" + strServerName) & ","
                 Next
             End If
 
@@ -277,7 +277,7 @@ Partial Public Class frmPermissionsModifier
                 Else
                     strServer = Mid(strServerName, 2)
                 End If
-                strQuery = "Select * from [" + ADConnectionManager.GetSQLTablesName & pstr_table + "tblStatus]where [Src] = " & ReportHelpers.Quotes("\\" + strServer) + "  And [ReportName] = " & ReportHelpers.Quotes(strServerLocalName)
+                strQuery = "Select * from [" + ADConnectionManager.GetSQLTablesName & pstr_table + "tblStatus]where [Src] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" + strServer) + "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strServerLocalName)
                 If ReportHelpers.HasData(strQuery, strDBName) Then
                     ' Do Nothing.
                 Else

@@ -86,11 +86,11 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                     Exit Sub
                 End If
             Else
-                ReportHelpers.GetComputerNameFromUncPath(strshareentry, strComputerName)
-                ReportHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, strDomainName, strFolderPath, objprofilepath)
+                NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strshareentry, strComputerName)
+                NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, strDomainName, strFolderPath, objprofilepath)
                 ' The node is added only when both a domain name and a folder path were found.
                 ' Otherwise the sub returns without a message.
-                If (Not ReportHelpers.ISEmpty(strDomainName) And Not ReportHelpers.ISEmpty(strFolderPath)) Then
+                If (Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomainName) And Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFolderPath)) Then
                     ' Both folders and files are accepted as custom entries.
                     If (Directory.Exists(strshareentry)) Then
                         AddCustomFolderNode(FolderTree, strshareentry)
@@ -380,9 +380,9 @@ ErrHandler:
                     If objNode.ImageKey = "shares" And Not objNode.Tag = "ScanShares" Then
                         _currentAccount = objNode.Text
                         ProcessshareinputandConnect(objNode.Parent.Parent.Parent.Text + "\" + objNode.Parent.Text, True, objNode, True)
-                        If ReportHelpers.GetComputerNameFromUncPath(_currentAccount, resourceName) Then
-                            If ReportHelpers.GetComputerDomainName(resourceName, Nothing, Nothing, True, Me.Handle.ToInt32, domainName, storageId, UNCCollection) Then
-                                If Not ReportHelpers.ISEmpty(domainName) Then
+                        If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(_currentAccount, resourceName) Then
+                            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(resourceName, Nothing, Nothing, True, Me.Handle.ToInt32, domainName, storageId, UNCCollection) Then
+                                If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(domainName) Then
                                     statusupdater.StartProcess(Nothing, "EnumerateAccounts", Nothing)
                                     ' The grids are filled only after an error-free enumeration.
                                     ' On failure, AddButton stays disabled from the reset above.
@@ -402,9 +402,9 @@ ErrHandler:
                         ' Uses Name, the full path given as the key when the node was added.
                         ' Folder nodes show only the leaf name as Text.
                         _currentAccount = objNode.Name
-                        If ReportHelpers.GetComputerNameFromUncPath(_currentAccount, resourceName) Then
-                            If ReportHelpers.GetComputerDomainName(resourceName, Nothing, Nothing, True, Me.Handle.ToInt32, domainName, storageId, UNCCollection) Then
-                                If Not ReportHelpers.ISEmpty(domainName) Then
+                        If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(_currentAccount, resourceName) Then
+                            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(resourceName, Nothing, Nothing, True, Me.Handle.ToInt32, domainName, storageId, UNCCollection) Then
+                                If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(domainName) Then
                                     statusupdater.StartProcess(Nothing, "EnumerateAccounts", Nothing)
                                     If Me.IsErrorFreeStatus = True Then
                                         FillAccountGrid(SelectionGrid, SecondaryGrid)

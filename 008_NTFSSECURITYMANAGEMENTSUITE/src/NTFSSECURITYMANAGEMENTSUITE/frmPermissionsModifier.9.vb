@@ -166,11 +166,11 @@ Partial Public Class frmPermissionsModifier
                     Return
                 End If
             Else
-                ReportHelpers.GetComputerNameFromUncPath(UNCPath, ComputerName)
-                ReportHelpers.GetComputerDomainName(ComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), domainName, domainAccountName, localShare)
+                NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(UNCPath, ComputerName)
+                NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(ComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), domainName, domainAccountName, localShare)
                 ' Continues only when both the domain and the account name are resolved. Otherwise
                 ' it returns without any message.
-                If Not (ReportHelpers.ISEmpty(domainName)) And Not (ReportHelpers.ISEmpty(domainAccountName)) Then
+                If Not (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(domainName)) And Not (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(domainAccountName)) Then
                     ' Both existing folders and existing files are accepted as custom entries.
                     If (IO.Directory.Exists(UNCPath)) Then
                         Call AddCustomFolderNode(Me.FolderTree, UNCPath)
@@ -230,7 +230,7 @@ Partial Public Class frmPermissionsModifier
         End If
         ' _selectedDomain holds the chosen text file path. It is set before the progress dialog,
         ' which is given this form as its DataCollectorObject.
-        If Not ReportHelpers.ISEmpty(Me._selectedDomain) Then
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Me._selectedDomain) Then
             mobjupdateDialog = New ProgressDialogController
             mobjupdateDialog.DialogCaption = "Importing..."
             mobjupdateDialog.DataCollectorObject = Me
@@ -281,7 +281,7 @@ Partial Public Class frmPermissionsModifier
 
         ImportUNCFolderPathListFromFile = False
 
-        If Not ReportHelpers.ISEmpty(strFilePathName) Then
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilePathName) Then
             Cursor.Current = Cursors.WaitCursor
             ' intFileNumber stays 0 when no file is opened, and the exit block relies on that to
             ' skip FileClose.
@@ -307,11 +307,11 @@ Partial Public Class frmPermissionsModifier
                     Dim domainName As String = String.Empty
                     Dim domainAccountName As String = String.Empty
                     Dim localshare As Object = Nothing
-                    ReportHelpers.GetComputerNameFromUncPath(strUNCFolderPath, ComputerName)
-                    ReportHelpers.GetComputerDomainName(ComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), domainName, domainAccountName, localshare)
+                    NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strUNCFolderPath, ComputerName)
+                    NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(ComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), domainName, domainAccountName, localshare)
                     ' Lines whose computer name or domain cannot be resolved are skipped without a
                     ' message.
-                    If Not ReportHelpers.ISEmpty(domainName) And Not ReportHelpers.ISEmpty(domainAccountName) Then
+                    If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(domainName) And Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(domainAccountName) Then
                         If (IO.Directory.Exists(strUNCFolderPath)) Then
                             Call AddCustomFolderNode(Me.FolderTree, strUNCFolderPath)
                             bIsImportSuccessfull = True

@@ -350,7 +350,7 @@ lblError:
                 ' The category is read from the third column written by AddReportsToListView.
                 LStrReportCategory = (lstSavedReports.SelectedItems(0).SubItems(2).Text)
 
-                LDlgResult = MessageBox.Show("Do you want to delete search " & ReportHelpers.Quotes(LStrSearchName) & "?",
+                LDlgResult = MessageBox.Show("Do you want to delete search " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(LStrSearchName) & "?",
                                              GStr_MsgCap,
                                              MessageBoxButtons.YesNo,
                                              MessageBoxIcon.Question)
@@ -411,13 +411,13 @@ lblError:
                 If ADConnectionManager.BackEndDatabase = BackEndSupport.MSAccess Then
                     ReportHelpers.DeleteTableRows(pTable,
                            mGlob.CurrentPath("PermissionManager" & ".dat", True),
-                           "[TaskName]=" & ReportHelpers.Quotes(SearchName))
+                           "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(SearchName))
                 Else
                     ' For example, tblReplaceLevels becomes PermissionManagertblReplaceLevels. The
                     ' database name is mGlob.NTFS_AUDITOR, a hyphen, and the local computer name.
                     ReportHelpers.ZapSQLTable("PermissionManager" & pTable,
                                    mGlob.NTFS_AUDITOR & "-" & My.Computer.Name,
-                                   "[TaskName]=" & ReportHelpers.Quotes(SearchName))
+                                   "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(SearchName))
                 End If
             Next
 
@@ -455,11 +455,11 @@ lblError:
                 If ADConnectionManager.BackEndDatabase = BackEndSupport.MSAccess Then
                     ReportHelpers.DeleteTableRows(pTable,
                            mGlob.CurrentPath("PermissionManager" & ".dat", True),
-                           "[TaskName]=" & ReportHelpers.Quotes(SearchName))
+                           "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(SearchName))
                 Else
                     ReportHelpers.ZapSQLTable("PermissionManager" & pTable,
                                    mGlob.NTFS_AUDITOR & "-" & My.Computer.Name,
-                                   "[TaskName]=" & ReportHelpers.Quotes(SearchName))
+                                   "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(SearchName))
                 End If
             Next
 
@@ -494,11 +494,11 @@ lblError:
                 If ADConnectionManager.BackEndDatabase = BackEndSupport.MSAccess Then
                     ReportHelpers.DeleteTableRows(pTable,
                            mGlob.CurrentPath("PermissionManager" & ".dat", True),
-                           "[TaskName]=" & ReportHelpers.Quotes(SearchName))
+                           "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(SearchName))
                 Else
                     ReportHelpers.ZapSQLTable("PermissionManager" & pTable,
                                    mGlob.NTFS_AUDITOR & "-" & My.Computer.Name,
-                                   "[TaskName]=" & ReportHelpers.Quotes(SearchName))
+                                   "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(SearchName))
                 End If
             Next
             ReloadReports()
@@ -878,11 +878,11 @@ lblError:
         Dim larrErr As Object
 
         For Each itm In larrListViewTarget
-            If (ReportHelpers.GetComputerNameFromUncPath(itm, ComputerName)) Then
+            If (NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(itm, ComputerName)) Then
                 strDomain = String.Empty
                 strError = String.Empty
                 larrErr = Nothing
-                If (ReportHelpers.GetComputerDomainName(ComputerName, _
+                If (NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(ComputerName, _
                                             Nothing, _
                                             Nothing, _
                                             True, _
@@ -891,7 +891,7 @@ lblError:
                                             strError, _
                                             larrErr)) Then
                     ' The lookup itself succeeded but returned no domain.
-                    If (ReportHelpers.ISEmpty(strDomain)) Then
+                    If (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomain)) Then
                         MsgBox("Unable to determine the domain to which the computer belongs for the share " & itm, MsgBoxStyle.Exclamation, GStr_MsgCap)
                     End If
                 Else
@@ -1272,11 +1272,11 @@ lblError:
                 If ADConnectionManager.BackEndDatabase = BackEndSupport.MSAccess Then
                     ReportHelpers.DeleteTableRows(pTable,
                            mGlob.CurrentPath("PermissionManager" & ".dat", True),
-                           "[TaskName]=" & ReportHelpers.Quotes(SearchName))
+                           "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(SearchName))
                 Else
                     ReportHelpers.ZapSQLTable("PermissionManager" & pTable,
                                    mGlob.NTFS_AUDITOR & "-" & My.Computer.Name,
-                                   "[TaskName]=" & ReportHelpers.Quotes(SearchName))
+                                   "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(SearchName))
                 End If
             Next
 

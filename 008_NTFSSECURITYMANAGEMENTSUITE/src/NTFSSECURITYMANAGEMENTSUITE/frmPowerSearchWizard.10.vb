@@ -26,9 +26,9 @@ Partial Public Class frmPowerSearchWizard
             ' Access and SQL Server use different table names and different open and close
             ' helpers. Every later step branches on this same setting, so each open helper must
             ' stay paired with its matching close helper.
-            If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
-                ReportHelpers.DeleteTableRows("tblSelectedBasicPermissions", StartupModule.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.DeleteTableRows("tblSelectedBasicPermissions", StartupModule.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
                 objLib = CreateObject("ADODB.Connection")
 
@@ -39,7 +39,7 @@ Partial Public Class frmPowerSearchWizard
                 ' SQL Server table names are built from the GetSQLTablesName prefix plus
                 ' "PowerSearch" and the table name. They are bracketed because they are put
                 ' together by concatenation.
-                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "PowerSearchtblSelectedBasicPermissions]", StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "PowerSearchtblSelectedBasicPermissions]", StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
                 blnIsLibraryOpen = ReportHelpers.OpenDBConnectionEx(objLib, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
 
@@ -47,7 +47,7 @@ Partial Public Class frmPowerSearchWizard
 
             If blnIsLibraryOpen = True Then
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     objRS = CreateObject("ADODB.Recordset")
 
@@ -78,7 +78,7 @@ Partial Public Class frmPowerSearchWizard
 
                     ' The recordset is closed before its connection, using the helper that matches
                     ' the back end that opened it.
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(objRS, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(objRS)
@@ -86,7 +86,7 @@ Partial Public Class frmPowerSearchWizard
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objLib)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objLib)
@@ -115,9 +115,9 @@ Partial Public Class frmPowerSearchWizard
 
         Try
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
-                ReportHelpers.DeleteTableRows("tblSelectedAdvancedPermissions", StartupModule.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.DeleteTableRows("tblSelectedAdvancedPermissions", StartupModule.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
                 objLib = CreateObject("ADODB.Connection")
 
@@ -125,7 +125,7 @@ Partial Public Class frmPowerSearchWizard
 
             Else
 
-                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "PowerSearchtblSelectedAdvancedPermissions]", StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "PowerSearchtblSelectedAdvancedPermissions]", StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
                 blnIsLibraryOpen = ReportHelpers.OpenDBConnectionEx(objLib, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
 
@@ -133,7 +133,7 @@ Partial Public Class frmPowerSearchWizard
 
             If blnIsLibraryOpen = True Then
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     objRS = CreateObject("ADODB.Recordset")
 
@@ -158,7 +158,7 @@ Partial Public Class frmPowerSearchWizard
                         End If
                     Next
 
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(objRS, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(objRS)
@@ -166,7 +166,7 @@ Partial Public Class frmPowerSearchWizard
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objLib)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objLib)
@@ -195,9 +195,9 @@ Partial Public Class frmPowerSearchWizard
 
         Try
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
-                ReportHelpers.DeleteTableRows("tblSelectedCommonPermissions", StartupModule.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.DeleteTableRows("tblSelectedCommonPermissions", StartupModule.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
                 objLib = CreateObject("ADODB.Connection")
 
@@ -205,7 +205,7 @@ Partial Public Class frmPowerSearchWizard
 
             Else
 
-                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "PowerSearchtblSelectedCommonPermissions]", StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "PowerSearchtblSelectedCommonPermissions]", StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
                 blnIsLibraryOpen = ReportHelpers.OpenDBConnectionEx(objLib, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
 
@@ -213,7 +213,7 @@ Partial Public Class frmPowerSearchWizard
 
             If blnIsLibraryOpen = True Then
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     objRS = CreateObject("ADODB.Recordset")
 
@@ -238,7 +238,7 @@ Partial Public Class frmPowerSearchWizard
                         End If
                     Next
 
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(objRS, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(objRS)
@@ -246,7 +246,7 @@ Partial Public Class frmPowerSearchWizard
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objLib)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objLib)
@@ -283,9 +283,9 @@ Partial Public Class frmPowerSearchWizard
 
         Try
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
-                ReportHelpers.DeleteTableRows("tblSearchReports", StartupModule.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.DeleteTableRows("tblSearchReports", StartupModule.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
                 objLib = CreateObject("ADODB.Connection")
 
@@ -293,7 +293,7 @@ Partial Public Class frmPowerSearchWizard
 
             Else
 
-                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "PowerSearchtblSearchReports]", StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "PowerSearchtblSearchReports]", StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
                 blnIsLibraryOpen = ReportHelpers.OpenDBConnectionEx(objLib, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
 
@@ -301,7 +301,7 @@ Partial Public Class frmPowerSearchWizard
 
             If blnIsLibraryOpen = True Then
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     objRS = CreateObject("ADODB.Recordset")
 
@@ -346,7 +346,7 @@ Partial Public Class frmPowerSearchWizard
 
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(objRS, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(objRS)
@@ -354,7 +354,7 @@ Partial Public Class frmPowerSearchWizard
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objLib)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objLib)
@@ -399,11 +399,11 @@ Partial Public Class frmPowerSearchWizard
         strHideIdenticalPermissions = String.Empty
         strExact = String.Empty
 
-        If ReportHelpers.ISEmpty(strDBFullPath) = False And ReportHelpers.ISEmpty(strReportID) = False Then
+        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDBFullPath) = False And NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strReportID) = False Then
 
             ' The filter is on TaskName only, so rows saved under a different ReportID for the
             ' same task are removed too.
-            ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+            ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
             If ReportHelpers.OpenDBConnectionEx(objLib, strDBFullPath) = True Then
 

@@ -227,7 +227,7 @@ Partial Public Class frmPowerSearchWizard
                     For rows = 0 To objListView.Rows.Count - 1 Step 1
                         If (objListView.Rows(rows).Cells(0).Value = "Click here to add user or group accounts") Then Continue For
                         objRecordset.AddNew()
-                        If NtfsSecurityReports.ReportHelpers.ISEmpty(Trim(strTaskName)) = False Then
+                        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(strTaskName)) = False Then
                             objRecordset("TaskName").Value = strTaskName
                         End If
                         If (String.IsNullOrEmpty(strHostName)) Then
@@ -276,7 +276,7 @@ Partial Public Class frmPowerSearchWizard
                 For rows = 0 To objListView.Rows.Count - 1 Step 1
                     If (objListView.Rows(rows).Cells(0).Value = "Click here to add user or group accounts") Then Continue For
                     objRecordset.AddNew()
-                    If NtfsSecurityReports.ReportHelpers.ISEmpty(Trim(strTaskName)) = False Then
+                    If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(strTaskName)) = False Then
                         objRecordset("TaskName").Value = strTaskName
                     End If
                     strServerName = String.Empty

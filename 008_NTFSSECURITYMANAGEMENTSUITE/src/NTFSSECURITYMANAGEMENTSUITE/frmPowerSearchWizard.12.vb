@@ -20,7 +20,7 @@ Partial Public Class frmPowerSearchWizard
         bReturn = False
         bRS = False
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objDBConnection = CreateObject("ADODB.Connection")
                 ' Access and SQL Server use different open and close helpers, and each pair must
                 ' match. Every close below checks the same back-end setting.
@@ -32,11 +32,11 @@ Partial Public Class frmPowerSearchWizard
                 strHostName = strHostOptionReportName
 
                 'delete all already existed entries for same selection
-                If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Option 128 is the ADO flag adExecuteNoRecords, because the delete returns no
                     ' rows. Deleting first means saving the same task and object type again
                     ' replaces its rows instead of adding duplicates.
-                    objDBConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strHostName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strReportType), , 128S)
+                    objDBConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strHostName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportType), , 128S)
                     objSetHostsList = CreateObject("ADODB.Recordset")
                     ' The "where 1=2" filter opens an empty recordset that still has the table's
                     ' columns, so AddNew can add a row without loading existing rows.
@@ -44,7 +44,7 @@ Partial Public Class frmPowerSearchWizard
                 Else
                     ' The SQL Server table name is the configured prefix plus "PowerSearch" plus
                     ' the Access table name.
-                    objDBConnection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strHostName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strReportType), , 128S)
+                    objDBConnection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strHostName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportType), , 128S)
                     bRS = OpenRecordsetEx(objDBConnection, objSetHostsList, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblHostsListForObjectEnum] where 1=2")
                 End If
                 If bRS Then
@@ -57,13 +57,13 @@ Partial Public Class frmPowerSearchWizard
                     objSetHostsList("HostOption") = 2
                     objSetHostsList("ProfileName") = strRepProfileName
                     objSetHostsList.Update()
-                    If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(objSetHostsList, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(objSetHostsList)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objDBConnection)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objDBConnection)
@@ -85,21 +85,21 @@ Partial Public Class frmPowerSearchWizard
         bReturn = False
         bRS = False
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objDBConnection = CreateObject("ADODB.Connection")
                 bReturn = ReportHelpers.OpenConnection(objDBConnection, StartupModule.GObj_DataHandler.DbName("Power Search"))
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SingleSql Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 bReturn = ReportHelpers.OpenDBConnectionEx(objDBConnection, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If bReturn Then
                 strSum = strTaskName
                 'delete all already existed entries for same selection
-                If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
-                    objDBConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strTaskName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strReportName), , 128S)
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    objDBConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName), , 128S)
                     objSetHostsList = CreateObject("ADODB.Recordset")
                     bRS = ReportHelpers.OpenRecordSet(objSetHostsList, "Select * from tblHostsListForObjectEnum where 1=2", objDBConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SingleSql Then
-                    objDBConnection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strTaskName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strReportName), , 128S)
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+                    objDBConnection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName), , 128S)
                     bRS = OpenRecordsetEx(objDBConnection, objSetHostsList, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblHostsListForObjectEnum] where 1=2")
                 End If
                 If bRS Then
@@ -112,13 +112,13 @@ Partial Public Class frmPowerSearchWizard
                     objSetHostsList("HostOption") = intGroupNum
                     objSetHostsList("ProfileName") = strProfileName
                     objSetHostsList.Update()
-                    If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(objSetHostsList, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(objSetHostsList)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objDBConnection)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objDBConnection)
@@ -174,7 +174,7 @@ Partial Public Class frmPowerSearchWizard
         Dim objOBJConnection As Object = Nothing
         Dim objAccountsList As Object = Nothing
         'delete all already existed entries for same selection
-        ReportHelpers.DeleteTableRows("tblAccountsList", strDBName, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+        ReportHelpers.DeleteTableRows("tblAccountsList", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
         objOBJConnection = CreateObject("ADODB.Connection")
         If ReportHelpers.OpenConnection(objOBJConnection, strDBName) Then
             objAccountsList = CreateObject("ADODB.Recordset")
@@ -187,7 +187,7 @@ Partial Public Class frmPowerSearchWizard
                     objAccountsList.AddNew()
                     ' A blank or all-space task name leaves the TaskName column unset on the new
                     ' row.
-                    If Not ReportHelpers.ISEmpty(Trim(strTaskName)) Then
+                    If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(strTaskName)) Then
                         objAccountsList("TaskName").Value = strTaskName
                     End If
                     Dim strHostName As String = String.Empty
@@ -223,21 +223,21 @@ Partial Public Class frmPowerSearchWizard
         Dim objSetComputerList As Object = Nothing
         bReturn = False
         Dim bRS As Boolean = False
-        If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objDBConnection = CreateObject("ADODB.Connection")
             bReturn = ReportHelpers.OpenConnection(objDBConnection, StartupModule.GObj_DataHandler.DbName("Power Search"))
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SingleSql Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             bReturn = ReportHelpers.OpenDBConnectionEx(objDBConnection, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
         End If
         If bReturn Then
             'delete all already existed entries for same selection
             Dim strHostName As String = strDomainOptionReportName
-            If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
-                objDBConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strHostName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strReportType), , 128S)
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                objDBConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strHostName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportType), , 128S)
                 objSetComputerList = CreateObject("ADODB.Recordset")
                 bRS = ReportHelpers.OpenRecordSet(objSetComputerList, "Select * from tblHostsListForObjectEnum where 1=2", objDBConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SingleSql Then
-                objDBConnection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strHostName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strReportType), , 128S)
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+                objDBConnection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strHostName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportType), , 128S)
                 bRS = OpenRecordsetEx(objDBConnection, objSetComputerList, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblHostsListForObjectEnum] where 1=2")
             End If
             If bRS Then
@@ -255,13 +255,13 @@ Partial Public Class frmPowerSearchWizard
                     objSetComputerList("ProfileName") = strRepProfileName
                     objSetComputerList.Update()
                 Next
-                If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(objSetComputerList, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(objSetComputerList)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(objDBConnection)
             Else
                 ReportHelpers.CloseDBConnectionEx(objDBConnection)

@@ -20,11 +20,11 @@ Partial Public Class frmPowerSearchWizard
         ' outputs keep whatever values the caller passed in.
         blnHideIdenticalPermissions = False
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSJet Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             RPT_CN = CreateObject("ADODB.Connection")
             rs = CreateObject("ADODB.Recordset")
             If ReportHelpers.OpenConnection(RPT_CN, strDBFullPath) Then
-                If ReportHelpers.OpenRecordSet(rs, "SELECT * FROM [" & "tblFolderPermReportLevelOptions] WHERE [TaskName] = " & ReportHelpers.Quotes(strReportID), RPT_CN, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly) Then
+                If ReportHelpers.OpenRecordSet(rs, "SELECT * FROM [" & "tblFolderPermReportLevelOptions] WHERE [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID), RPT_CN, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly) Then
                     If Not rs.EOF Then
                         ' Only the exact value "Y" gives True. "N" and any other value give False.
                         blnHideIdenticalPermissions = IIf(rs("Hide Identical Permissions").Value = "Y", True, False)
@@ -38,11 +38,11 @@ Partial Public Class frmPowerSearchWizard
                 End If
                 ReportHelpers.CloseConnection(RPT_CN)
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabases.MSSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.OpenDBConnectionEx(RPT_CN, strDBFullPath) Then
                 ' On SQL Server the table name carries the GetSQLTablesName prefix and a
                 ' "PowerSearch" prefix. The Jet table above uses neither.
-                If mGlob.OpenRecordsetEx(RPT_CN, rs, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & "PowerSearchtblFolderPermReportLevelOptions] WHERE [TaskName] = " & ReportHelpers.Quotes(strReportID)) Then
+                If mGlob.OpenRecordsetEx(RPT_CN, rs, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & "PowerSearchtblFolderPermReportLevelOptions] WHERE [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID)) Then
                     If Not rs.EOF Then
                         blnHideIdenticalPermissions = IIf(rs("Hide Identical Permissions").Value = "Y", True, False)
                         blnIncludeFiles = IIf(rs("Include Files").Value = "Y", True, False)
@@ -59,7 +59,7 @@ Partial Public Class frmPowerSearchWizard
 LEH:
         ' Jet objects are closed only when State is nonzero, so objects already closed on the
         ' normal path are not closed again.
-        If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSJet Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If Not rs Is Nothing Then
                 If rs.State Then rs.Close()
             End If
@@ -68,7 +68,7 @@ LEH:
             End If
             RPT_CN = Nothing
             rs = Nothing
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabases.MSSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ReportHelpers.CloseRecordsetEx(rs)
             ReportHelpers.CloseDBConnectionEx(objSqlConn)
             objSqlCommand = Nothing
@@ -91,22 +91,22 @@ LEH:
         ' errors.
         ReportHelpers.LockWindowUpdate(objSharesGrid.Handle.ToInt32)
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSJet Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ADOConn = CreateObject("ADODB.Connection")
             blnADOP = ReportHelpers.OpenConnection(ADOConn, StartupModule.GObj_DataHandler.DbName("Power Search"))
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabases.MSSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             blnADOP = ReportHelpers.OpenDBConnectionEx(ADOConn, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
             SQLStr = StartupModule.GObj_DataHandler.GetTableResName("Power Search")
         End If
         ' For Jet, SQLStr is still empty here, so the table name is the prefix plus
         ' "tblSharedFoldersList". For SQL Server, the Power Search resource name sits between
         ' them.
-        SQLStr = "Select * from [" & ADConnectionManager.GetSQLTablesName & SQLStr & "tblSharedFoldersList] where [TaskName] = " & ReportHelpers.Quotes(strSearchID)
+        SQLStr = "Select * from [" & ADConnectionManager.GetSQLTablesName & SQLStr & "tblSharedFoldersList] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strSearchID)
         If blnADOP Then
-            If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSJet Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rsShares = CreateObject("ADODB.Recordset")
                 blnADORS = ReportHelpers.OpenRecordSet(rsShares, SQLStr, ADOConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabases.MSSQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnADORS = mGlob.OpenRecordsetEx(ADOConn, rsShares, SQLStr)
             End If
             If blnADORS Then
@@ -116,7 +116,7 @@ LEH:
 
                     ' When no computer name can be taken from the path, the whole path is used as
                     ' the computer name and the row is labelled " (All Shares)".
-                    If Not ReportHelpers.GetComputerNameFromUncPath(strSharedFolderName, strRemoteComputerName) Then
+                    If Not NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strSharedFolderName, strRemoteComputerName) Then
                         strRemoteComputerName = strSharedFolderName
                         strAdminPrivShareName = " (All Shares)"
                     Else
@@ -180,13 +180,13 @@ LEH:
                     Err.Clear()
                     rsShares.MoveNext()
                 End While
-                If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSJet Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(rsShares, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(rsShares)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSJet Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(ADOConn)
             Else
                 ReportHelpers.CloseDBConnectionEx(ADOConn)

@@ -25,22 +25,22 @@ Partial Public Class frmPowerSearchWizard
             Cursor.Current = Cursors.WaitCursor
             ' For any other back end bln stays False, so nothing is read and the ByRef outputs
             ' keep their incoming values.
-            If ADConnectionManager.BackEndDatabase = BackEnd.Access Then ''Access
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then ''Access
                 objADOConn = CreateObject("ADODB.Connection")
                 bln = ReportHelpers.OpenConnection(objADOConn, GObj_DataHandler.DbName("Power Search"))
-            ElseIf ADConnectionManager.BackEndDatabase = BackEnd.SQLServer Then ''SQL Server
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then ''SQL Server
                 bln = ReportHelpers.OpenDBConnectionEx(objADOConn, GObj_DataHandler.SingleSQLDbName("Power Search"))
                 strTableName = GObj_DataHandler.GetTableResName("Power Search")
             End If
 
             ' strTableName is empty for Access, so there the table is just the shared prefix plus
             ' tblHostsListForObjectEnum.
-            strQuery = "Select distinct * from [" & ADConnectionManager.GetSQLTablesName() & strTableName & "tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strTaskName) & " And [Enum Object Type] = " & ReportHelpers.Quotes(strObjEnumType)
+            strQuery = "Select distinct * from [" & ADConnectionManager.GetSQLTablesName() & strTableName & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " And [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjEnumType)
             If bln Then
-                If ADConnectionManager.BackEndDatabase = BackEnd.Access Then ''Access
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then ''Access
                     objADORS = CreateObject("ADODB.Recordset")
                     blnIfLoaded = ReportHelpers.OpenRecordSet(objADORS, strQuery, objADOConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = BackEnd.SQLServer Then ''SQL Server
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then ''SQL Server
                     blnIfLoaded = OpenRecordsetEx(objADOConn, objADORS, strQuery)
                 End If
                 If blnIfLoaded Then
@@ -72,14 +72,14 @@ Partial Public Class frmPowerSearchWizard
                         objADORS.MoveNext()
                     End While
                     ''Close the Recordset
-                    If ADConnectionManager.BackEndDatabase = BackEnd.Access Then ''Access
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then ''Access
                         ReportHelpers.CloseRecordset(objADORS, True)
                     Else ''SQL Server
                         ReportHelpers.CloseRecordsetEx(objADORS)
                     End If
                 End If
                 ''Close the connection
-                If ADConnectionManager.BackEndDatabase = BackEnd.Access Then ''Access
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then ''Access
                     ReportHelpers.CloseConnection(objADOConn)
                 Else ''SQL Server
                     ReportHelpers.CloseDBConnectionEx(objADOConn)
@@ -132,7 +132,7 @@ Partial Public Class frmPowerSearchWizard
         Dim blnResult As Boolean = False
         Dim strTableName As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = BackEnd.Access Then ''Access
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then ''Access
                 objADOConn = CreateObject("ADODB.Connection")
                 bln = ReportHelpers.OpenConnection(objADOConn, GObj_DataHandler.DbName("Power Search"))
             Else 'SQL Server
@@ -143,7 +143,7 @@ Partial Public Class frmPowerSearchWizard
                 ' This recordset is replaced by the one Execute returns.
                 objADORs = CreateObject("ADODB.Recordset")
 
-                objADORs = objADOConn.Execute(("Select count(*) as FldCount from [" & ADConnectionManager.GetSQLTablesName() & strTableName & "tblSearchReports] where [TaskName]=" & ReportHelpers.Quotes(strTaskName)))
+                objADORs = objADOConn.Execute(("Select count(*) as FldCount from [" & ADConnectionManager.GetSQLTablesName() & strTableName & "tblSearchReports] where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName)))
                 If objADORs.state Then
                     ' True only when no report with this task name exists, so the name is free; a
                     ' count above 0, a failed connection, a closed recordset or an exception all
@@ -155,13 +155,13 @@ Partial Public Class frmPowerSearchWizard
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = BackEnd.Access Then ''Access
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then ''Access
                     ReportHelpers.CloseRecordset(objADORs, True)
                 Else ''SQL
                     ReportHelpers.CloseRecordsetEx(objADORs)
                 End If
 
-                If ADConnectionManager.BackEndDatabase = BackEnd.Access Then ''Access
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then ''Access
                     ReportHelpers.CloseConnection(objADOConn)
                 Else ''SQL
                     ReportHelpers.CloseDBConnectionEx(objADOConn)
@@ -194,9 +194,9 @@ Partial Public Class frmPowerSearchWizard
 
             ' Enumerator storage is checked for the active back end before any accounts are
             ' collected.
-            If ADConnectionManager.BackEndDatabase = BackEnd.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = BackEnd.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
@@ -224,13 +224,13 @@ Partial Public Class frmPowerSearchWizard
         Dim SQLConn As SqlConnection = Nothing
         Dim objADODataSet As DataSet
         Dim SQLAdapter As SqlDataAdapter = Nothing
-        If ADConnectionManager.BackEndDatabase = BackEnd.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' The stored ServerName carries a leading "\\", so "DC01" is matched as '\\DC01'.
             ' Access uses the plain table name; SQL Server names the database and adds the table
             ' prefix.
-            strSqlStmt = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & ReportHelpers.Quotes("\\" & strServerName)
-        ElseIf ADConnectionManager.BackEndDatabase = BackEnd.SQLServer Then
-            strSqlStmt = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblDCAllAccounts] where [ServerName] = " & ReportHelpers.Quotes("\\" & strServerName)
+            strSqlStmt = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+            strSqlStmt = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblDCAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
         End If
 
         OleDbConn = Nothing
@@ -241,7 +241,7 @@ Partial Public Class frmPowerSearchWizard
         ' server's accounts.
         objgrdview.DataSource = Nothing
 
-        If ADConnectionManager.BackEndDatabase = BackEnd.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If ReportHelpers.OpenOLEDBConnection(OleDbConn, strDBName) = True Then
                 'Filling The DataSets To The ADODAdapter...
                 ADODAdapter = New OleDbDataAdapter(strSqlStmt, OleDbConn)
@@ -253,7 +253,7 @@ Partial Public Class frmPowerSearchWizard
             End If
 
             ReportHelpers.CloseOLEDBConnection(OleDbConn)
-        ElseIf ADConnectionManager.BackEndDatabase = BackEnd.SQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ' No database name is passed here because the SQL statement already qualifies the
             ' table with strDBName.
             If ReportHelpers.OpenSQLConnection(SQLConn, "") = True Then
@@ -299,10 +299,10 @@ Partial Public Class frmPowerSearchWizard
                         ' IIf is an ordinary function, so both DbName and SingleSQLDbName are
                         ' evaluated on every pass whatever the back end; only the chosen result is
                         ' passed on.
-                        AddDCAllAccountsListToListView(strServerName, IIf(ADConnectionManager.BackEndDatabase = BackEnd.Access, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                        AddDCAllAccountsListToListView(strServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")))
                     Next
                     For Each strShareName In SelectedWk.Keys
-                        AddAllWksAccountsListToListView(strShareName, IIf(ADConnectionManager.BackEndDatabase = BackEnd.Access, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                        AddAllWksAccountsListToListView(strShareName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")))
                     Next
                 Case "AddProfileShares"
                     AddSharesFromProfile(GridFolderList, _profileShares)

@@ -183,13 +183,13 @@ Partial Public Class frmPowerSearchWizard
 
         ' The Access store uses a fixed table name. The SQL store uses a database-qualified table
         ' whose name starts with the prefix from GetSQLTablesName.
-        If (ADConnectionManager.BackEndDatabase = BackEndDatabase.Access) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             strGetSQL = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= ?"
-        ElseIf (ADConnectionManager.BackEndDatabase = BackEndDatabase.SQL) Then
+        ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
             strGetSQL = "Select [Account Name],[Account Type],[ServerName] from " & BracketName(strDBName) & ".dbo." & BracketName(ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts") & " where [ServerName]= ?"
         End If
 
-        If (ADConnectionManager.BackEndDatabase = BackEndDatabase.Access) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             conConnection = CreateObject("ADODB.Connection")
             If (OpenConnection(conConnection, strDBName) = True) Then
                 ' The server name is prefixed with two backslashes before matching, so "SRV01"
@@ -219,7 +219,7 @@ Partial Public Class frmPowerSearchWizard
             ' On the Access path the connection is closed whether or not it opened; on the SQL
             ' path it is closed only after a successful open.
             Call CloseConnection(conConnection)
-        ElseIf (ADConnectionManager.BackEndDatabase = BackEndDatabase.SQL) Then
+        ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
             If (OpenDBConnectionEx(conConnection, strDBName) = True) Then
                 rstRecordset = OpenServerNameRecordset(conConnection, strGetSQL, "\\" & ServerName)
                 If (rstRecordset IsNot Nothing) Then
@@ -248,13 +248,13 @@ Partial Public Class frmPowerSearchWizard
         Dim conConnection As Object = Nothing
         Dim rstRecordset As Object = Nothing
 
-        If (ADConnectionManager.BackEndDatabase = BackEndDatabase.Access) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             strGetSQL = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = ?"
-        ElseIf (ADConnectionManager.BackEndDatabase = BackEndDatabase.SQL) Then
+        ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
             strGetSQL = "Select [Account Name],[Account Type],[ServerName] from " & BracketName(strDBName) & ".dbo." & BracketName(ADConnectionManager.GetSQLTablesName() & "EnumerationtblDCAllAccounts") & " where [ServerName] = ?"
         End If
 
-        If (ADConnectionManager.BackEndDatabase = BackEndDatabase.Access) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             conConnection = CreateObject("ADODB.Connection")
             If (OpenConnection(conConnection, strDBName) = True) Then
                 rstRecordset = OpenServerNameRecordset(conConnection, strGetSQL, "\\" & strServerName)
@@ -272,7 +272,7 @@ Partial Public Class frmPowerSearchWizard
                 End If
             End If
             Call CloseConnection(conConnection)
-        ElseIf (ADConnectionManager.BackEndDatabase = BackEndDatabase.SQL) Then
+        ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
             If (OpenDBConnectionEx(conConnection, strDBName) = True) Then
                 rstRecordset = OpenServerNameRecordset(conConnection, strGetSQL, "\\" & strServerName)
                 If (rstRecordset IsNot Nothing) Then

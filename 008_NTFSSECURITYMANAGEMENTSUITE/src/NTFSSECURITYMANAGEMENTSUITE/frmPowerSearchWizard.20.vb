@@ -162,12 +162,12 @@ Partial Public Class frmPowerSearchWizard
                         ' just below for every version. A share on a reachable computer is
                         ' therefore looked up twice in that case.
                         If mGlob.GB_FullVersion = False Then
-                            If ReportHelpers.GetComputerNameFromUncPath(strShare, strComputerNAme) = True Then
+                            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strShare, strComputerNAme) = True Then
                                 ' ComputersAlreadyValidated only ever gets computers whose lookup
                                 ' failed. A computer that resolved is looked up again for each of
                                 ' its shares.
                                 If ComputersAlreadyValidated.Contains(strComputerNAme) = False Then
-                                    If ReportHelpers.GetComputerDomainName(strComputerNAme, Nothing, Nothing, True, Me.Handle.ToInt32, strDomain, strErrMsg, arrvalues) = False Then
+                                    If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strComputerNAme, Nothing, Nothing, True, Me.Handle.ToInt32, strDomain, strErrMsg, arrvalues) = False Then
                                         strError = "An unknown error occurred."
                                         If IsNothing(arrvalues) = False Then
                                             ' When the lookup returns values, element 1 holds the
@@ -190,7 +190,7 @@ Partial Public Class frmPowerSearchWizard
                                     Else
                                         ' An empty domain does not list the computer. Each later
                                         ' share on it shows this message again.
-                                        If ReportHelpers.ISEmpty(strDomain) = True Then
+                                        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomain) = True Then
                                             MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
                                             Me.ScopeComboBox.Text = "--Select a Profile--"
                                             Continue For
@@ -199,9 +199,9 @@ Partial Public Class frmPowerSearchWizard
                                 End If
                             End If
                         End If
-                        If ReportHelpers.GetComputerNameFromUncPath(strShare, strComputerNAme) = True Then
+                        If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strShare, strComputerNAme) = True Then
                             If ComputersAlreadyValidated.Contains(strComputerNAme) = False Then
-                                If ReportHelpers.GetComputerDomainName(strComputerNAme, Nothing, Nothing, True, Me.Handle.ToInt32, strDomain, strErrMsg, arrvalues) = False Then
+                                If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strComputerNAme, Nothing, Nothing, True, Me.Handle.ToInt32, strDomain, strErrMsg, arrvalues) = False Then
                                     strError = "An unknown error occurred."
                                     If IsNothing(arrvalues) = False Then
                                         strError = CStr(arrvalues(1))
@@ -213,7 +213,7 @@ Partial Public Class frmPowerSearchWizard
                                     ComputersAlreadyValidated.Add(strComputerNAme)
                                     Continue For
                                 Else
-                                    If ReportHelpers.ISEmpty(strDomain) = True Then
+                                    If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomain) = True Then
                                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
                                         Me.ScopeComboBox.Text = "--Select a Profile--"
                                         Continue For
@@ -341,11 +341,11 @@ Partial Public Class frmPowerSearchWizard
             IsConnectionOpen = False
             IsWbkQueryOpen = False
             If ADConnectionManager.BackEndDatabase = mVariables.DBType.MSAccess Then
-                Call ReportHelpers.DeleteTableRows("tblPowerSearchFolderSearchoption", StartupModule.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                Call ReportHelpers.DeleteTableRows("tblPowerSearchFolderSearchoption", StartupModule.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
                 CnSavePowerSearchFolderSearchoption = CreateObject("ADODB.Connection")
                 IsConnectionOpen = ReportHelpers.OpenConnection(CnSavePowerSearchFolderSearchoption, StartupModule.GObj_DataHandler.DbName("Power Search"))
             Else
-                Call ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "PowerSearchtblPowerSearchFolderSearchoption]", StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                Call ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "PowerSearchtblPowerSearchFolderSearchoption]", StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
                 IsConnectionOpen = ReportHelpers.OpenDBConnectionEx(CnSavePowerSearchFolderSearchoption, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
 
@@ -425,9 +425,9 @@ Partial Public Class frmPowerSearchWizard
             If IsConnectionOpen Then
                 If ADConnectionManager.BackEndDatabase = mVariables.DBType.MSAccess Then
                     rsSavePowerSearchFolderSearchoption = CreateObject("ADODB.Recordset")
-                    IsWbkQueryOpen = ReportHelpers.OpenRecordSet(rsSavePowerSearchFolderSearchoption, "Select * from [tblPowerSearchFolderSearchoption] where [TaskName]=" & ReportHelpers.Quotes(strTaskName), CnSavePowerSearchFolderSearchoption, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
+                    IsWbkQueryOpen = ReportHelpers.OpenRecordSet(rsSavePowerSearchFolderSearchoption, "Select * from [tblPowerSearchFolderSearchoption] where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName), CnSavePowerSearchFolderSearchoption, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 Else
-                    IsWbkQueryOpen = mGlob.OpenRecordsetEx(CnSavePowerSearchFolderSearchoption, rsSavePowerSearchFolderSearchoption, "Select * from [" & ADConnectionManager.GetSQLTablesName & "PowerSearchtblPowerSearchFolderSearchoption] where [TaskName]=" & ReportHelpers.Quotes(strTaskName))
+                    IsWbkQueryOpen = mGlob.OpenRecordsetEx(CnSavePowerSearchFolderSearchoption, rsSavePowerSearchFolderSearchoption, "Select * from [" & ADConnectionManager.GetSQLTablesName & "PowerSearchtblPowerSearchFolderSearchoption] where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
                 End If
                 If IsWbkQueryOpen Then
 

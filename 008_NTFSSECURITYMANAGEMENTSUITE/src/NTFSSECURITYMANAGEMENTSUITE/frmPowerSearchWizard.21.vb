@@ -83,7 +83,7 @@ Partial Public Class frmPowerSearchWizard
                 GridAccountList.Rows.Add(LCase(strName))
                 TextSearchFilter.Text = String.Empty
             Else
-                MessageBox.Show(ReportHelpers.Quotes(strName) + " already exists in the list.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show(NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strName) + " already exists in the list.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
 
             End If
 
@@ -180,24 +180,24 @@ Partial Public Class frmPowerSearchWizard
 
         blnSuccess = False : Dim blnRes As Boolean = False
 
-        If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' Existing rows for this task are deleted before the insert, so each task name keeps a
             ' single row of account settings. If the connection then fails to open, the old row is
             ' gone and nothing replaces it.
-            ReportHelpers.DeleteTableRows("tblExactAccountsList", StartupModule.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+            ReportHelpers.DeleteTableRows("tblExactAccountsList", StartupModule.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             oConn = CreateObject("ADODB.Connection")
 
             blnSuccess = ReportHelpers.OpenConnection(oConn, StartupModule.GObj_DataHandler.DbName("Power Search"))
 
         Else
-            ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblExactAccountsList]", StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+            ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblExactAccountsList]", StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             blnSuccess = ReportHelpers.OpenDBConnectionEx(oConn, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
 
         End If
 
         If blnSuccess Then
 
-            If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 oRs = CreateObject("ADODB.Recordset")
 
                 ' The condition 1=2 returns no rows. It opens an empty recordset with the table's
@@ -216,7 +216,7 @@ Partial Public Class frmPowerSearchWizard
                 If Err.Number = 0 Then
                     oRs.AddNew()
 
-                    If Not ReportHelpers.ISEmpty(Trim(strTaskName)) Then
+                    If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(strTaskName)) Then
                         oRs("TaskName").Value = strTaskName
 
                     End If
@@ -236,7 +236,7 @@ Partial Public Class frmPowerSearchWizard
                 End If
 
                 ' The recordset is closed with the helper that matches the backend that opened it.
-                If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(oRs, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(oRs)
@@ -244,7 +244,7 @@ Partial Public Class frmPowerSearchWizard
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(oConn)
 
             Else
@@ -254,14 +254,14 @@ Partial Public Class frmPowerSearchWizard
 
         End If
 
-        If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ReportHelpers.CloseRecordset(oRs, True)
 
         Else
             ReportHelpers.CloseRecordsetEx(oRs)
         End If
 
-        If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ReportHelpers.CloseConnection(oConn)
 
         Else
@@ -287,7 +287,7 @@ Partial Public Class frmPowerSearchWizard
         Dim strTaskName As String = String.Empty, strNotExactAccount As String = String.Empty, strExactAccount As String = String.Empty
 
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 oConn = CreateObject("ADODB.Connection")
                 blnSuccess = ReportHelpers.OpenConnection(oConn, StartupModule.GObj_DataHandler.DbName("Power Search"))
 
@@ -298,15 +298,15 @@ Partial Public Class frmPowerSearchWizard
 
             If blnSuccess Then
 
-                If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     oRs = CreateObject("ADODB.Recordset")
-                    blnRes = ReportHelpers.OpenRecordSet(oRs, "Select * from [" & "tblExactAccountsList] where [TaskName]=" & ReportHelpers.Quotes(ReportName), oConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
+                    blnRes = ReportHelpers.OpenRecordSet(oRs, "Select * from [" & "tblExactAccountsList] where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReportName), oConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
 
                 Else
                     ' On SQL the table name is built from GetTableResName("Power Search"), while
                     ' the save path writes to a literal "PowerSearch" prefix. Both must resolve to
                     ' the same table for a saved row to be found.
-                    blnRes = mGlob.OpenRecordsetEx(oConn, oRs, "Select * from [" & ADConnectionManager.GetSQLTablesName() & StartupModule.GObj_DataHandler.GetTableResName("Power Search") & "tblExactAccountsList] where [TaskName]=" & ReportHelpers.Quotes(ReportName))
+                    blnRes = mGlob.OpenRecordsetEx(oConn, oRs, "Select * from [" & ADConnectionManager.GetSQLTablesName() & StartupModule.GObj_DataHandler.GetTableResName("Power Search") & "tblExactAccountsList] where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReportName))
 
                 End If
 
@@ -326,7 +326,7 @@ Partial Public Class frmPowerSearchWizard
 
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(oRs, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(oRs)
@@ -334,7 +334,7 @@ Partial Public Class frmPowerSearchWizard
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(oConn)
 
                 Else

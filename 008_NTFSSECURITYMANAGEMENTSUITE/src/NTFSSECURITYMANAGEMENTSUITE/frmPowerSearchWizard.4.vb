@@ -214,7 +214,7 @@ Partial Public Class frmPowerSearchWizard
 
         ' Existing rows for this report are deleted first, so saving twice replaces the list
         ' instead of duplicating it.
-        NtfsSecurityReports.ReportHelpers.DeleteTableRows("tblSharedFoldersList", strDBFileName, "[ReportID] = " & NtfsSecurityReports.ReportHelpers.Quotes(strReportID))
+        NtfsSecurityReports.ReportHelpers.DeleteTableRows("tblSharedFoldersList", strDBFileName, "[ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID))
 
         AccessDBconnection = CreateObject("ADODB.Connection") ' open the data connection 
         If NtfsSecurityReports.ReportHelpers.OpenConnection(AccessDBconnection, strDBFileName) Then

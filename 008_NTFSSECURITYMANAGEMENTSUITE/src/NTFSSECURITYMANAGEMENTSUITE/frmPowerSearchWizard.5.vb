@@ -31,13 +31,13 @@ Partial Public Class frmPowerSearchWizard
         ' Keeps the text after the first "-", e.g. "Reports-Enumeration-Shares" gives
         ' "Enumeration-Shares". Without a "-", InStr returns 0 and the whole string is kept.
         MStr_ReportName = Mid$(MStr_entryType, InStr(MStr_entryType, "-") + 1)
-        If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MS_Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             ' create the connection with the DB  
             obj_WSDBConn = CreateObject("ADODB.Connection")
             blnDBOpenFlg = ReportHelpers.OpenConnection(obj_WSDBConn, StartupModule.GObj_DataHandler.DbName("Power Search"))
 
-        ElseIf ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MS_SQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             'create the connection with the DB  
             blnDBOpenFlg = ReportHelpers.OpenDBConnectionEx(obj_WSDBConn, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
@@ -49,16 +49,16 @@ Partial Public Class frmPowerSearchWizard
         'Check if connections are opened
         If blnDBOpenFlg = True Then
 
-            If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MS_Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 ' create the recordset object 
                 obj_Rs = CreateObject("ADODB.Recordset")
                 ' frame the SQL query 
-                blnRsopenFlg = ReportHelpers.OpenRecordSet(obj_Rs, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strTaskName) & " And [Enum Object Type] = " & ReportHelpers.Quotes(MStr_entryType), obj_WSDBConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
+                blnRsopenFlg = ReportHelpers.OpenRecordSet(obj_Rs, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " And [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(MStr_entryType), obj_WSDBConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
 
-            ElseIf ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MS_SQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
-                blnRsopenFlg = mGlob.OpenRecordsetEx(obj_WSDBConn, obj_Rs, "Select * from [" & ADConnectionManager.GetSQLTablesName() & StrReportAtLocation & "tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strTaskName) & " And [Enum Object Type] = " & ReportHelpers.Quotes(MStr_entryType))
+                blnRsopenFlg = mGlob.OpenRecordsetEx(obj_WSDBConn, obj_Rs, "Select * from [" & ADConnectionManager.GetSQLTablesName() & StrReportAtLocation & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " And [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(MStr_entryType))
 
             End If
 
@@ -76,14 +76,14 @@ Partial Public Class frmPowerSearchWizard
                     ' Stops at the first host with no status row for this report, so True means at
                     ' least one host is missing. A status check at all is done only when the
                     ' recordset opened.
-                    If ReportHelpers.HasData("Select * from [" & ADConnectionManager.GetSQLTablesName() & StrReportAtLocation & "tblStatus] where [Src] = " & ReportHelpers.Quotes("\\" & strPath) & "  And [ReportName] = " & ReportHelpers.Quotes(MStr_ReportName), strexpResFile) = False Then
+                    If ReportHelpers.HasData("Select * from [" & ADConnectionManager.GetSQLTablesName() & StrReportAtLocation & "tblStatus] where [Src] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strPath) & "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(MStr_ReportName), strexpResFile) = False Then
                         AnyHostMissingStatus = True
                         Exit While
                     End If
                     obj_Rs.MoveNext()
                 End While
                 ' close the recordset object 
-                If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MS_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseRecordset(obj_Rs, True)
                 Else
                     Call ReportHelpers.CloseRecordsetEx(obj_Rs)
@@ -91,7 +91,7 @@ Partial Public Class frmPowerSearchWizard
             End If
 
             ' close the database connection
-            If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MS_Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call ReportHelpers.CloseConnection(obj_WSDBConn)
             Else
                 Call ReportHelpers.CloseDBConnectionEx(obj_WSDBConn)
@@ -123,7 +123,7 @@ Partial Public Class frmPowerSearchWizard
         End If
 
         ' Only trims when at least one type was chosen, so Len - 1 is never negative.
-        If ReportHelpers.ISEmpty(strGroup) = False Then
+        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strGroup) = False Then
             strGroup = Strings.Left(strGroup, Len(strGroup) - 1)
         End If
 
@@ -194,9 +194,9 @@ Partial Public Class frmPowerSearchWizard
 
             ' The enumerator tables are checked after all account info is gathered and before
             ' collection starts.
-            If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MS_Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MS_SQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
@@ -234,13 +234,13 @@ Partial Public Class frmPowerSearchWizard
 
         strDbTableName = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MS_Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             objDBConnection = CreateObject("ADODB.Connection")
 
             blnDB = ReportHelpers.OpenConnection(objDBConnection, StartupModule.GObj_DataHandler.DbName("Power Search"))
 
-        ElseIf ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MS_SQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             blnDB = ReportHelpers.OpenDBConnectionEx(objDBConnection, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
 
@@ -253,7 +253,7 @@ Partial Public Class frmPowerSearchWizard
 
         If blnDB = True Then
 
-            If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MS_Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 objRecordSet = CreateObject("ADODB.Recordset")
 
@@ -261,10 +261,10 @@ Partial Public Class frmPowerSearchWizard
                 ' ReDim below; the SQL branch asks for adUseClient explicitly for the same reason.
                 objRecordSet.CursorLocation = 3
 
-                blnRScreated = ReportHelpers.OpenRecordSet(objRecordSet, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strTaskName) & " And [Enum Object Type] = " & ReportHelpers.Quotes("Reports-Enumeration-Shares"), objDBConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MS_SQL Then
+                blnRScreated = ReportHelpers.OpenRecordSet(objRecordSet, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " And [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("Reports-Enumeration-Shares"), objDBConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
-                blnRScreated = ReportHelpers.OpenRecordsetEx_WithLocation(objDBConnection, objRecordSet, "Select * from [" & ADConnectionManager.GetSQLTablesName() & strDbTableName & "tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strTaskName) & " And [Enum Object Type] = " & ReportHelpers.Quotes("Reports-Enumeration-Shares"), ReportHelpers.CursorLocationEnum.adUseClient)
+                blnRScreated = ReportHelpers.OpenRecordsetEx_WithLocation(objDBConnection, objRecordSet, "Select * from [" & ADConnectionManager.GetSQLTablesName() & strDbTableName & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " And [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("Reports-Enumeration-Shares"), ReportHelpers.CursorLocationEnum.adUseClient)
             End If
 
             If blnRScreated = True Then
@@ -276,9 +276,9 @@ Partial Public Class frmPowerSearchWizard
 
                     objEnumerator.GObj_DataHandler = StartupModule.GObj_DataHandler
 
-                    If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MS_Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-                    ElseIf ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MS_SQL Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
                     End If
 
@@ -325,14 +325,14 @@ Partial Public Class frmPowerSearchWizard
                     objRecordSet.MoveNext()
 
                 End While
-                If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MS_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseRecordset(objRecordSet, True)
                 Else
                     Call ReportHelpers.CloseRecordsetEx(objRecordSet)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MS_Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call ReportHelpers.CloseConnection(objDBConnection)
             Else
                 Call ReportHelpers.CloseDBConnectionEx(objDBConnection)
@@ -375,15 +375,15 @@ Partial Public Class frmPowerSearchWizard
 
 
         ' strAccountList is put straight after "in" in the queries below.
-        If ReportHelpers.ISEmpty(strAccountList) = False Then
+        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strAccountList) = False Then
 
-            If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MS_Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 MObj_Connection = CreateObject("ADODB.Connection")
 
                 blnOpenConn = ReportHelpers.OpenConnection(MObj_Connection, strResFile)
 
-            ElseIf ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MS_SQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 'create the connection with the DB  
                 blnOpenConn = ReportHelpers.OpenDBConnectionEx(MObj_Connection, strResFile)
@@ -392,13 +392,13 @@ Partial Public Class frmPowerSearchWizard
 
             If blnOpenConn = True Then
 
-                If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MS_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     MRs_Object = CreateObject("ADODB.Recordset")
 
                     blnOpenRecordSet = ReportHelpers.OpenRecordSet(MRs_Object, "Select * from [tblShares] where [ServerName] in " & strAccountList, MObj_Connection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
 
-                ElseIf ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MS_SQL Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                     blnOpenRecordSet = mGlob.OpenRecordsetEx(MObj_Connection, MRs_Object, "Select * from [" & ADConnectionManager.GetSQLTablesName() & strRptName & "tblShares] where [ServerName] in " & strAccountList)
 
@@ -418,7 +418,7 @@ Partial Public Class frmPowerSearchWizard
 
                     End While
 
-                    If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MS_Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Call ReportHelpers.CloseRecordset(MRs_Object, True)
                     Else
                         Call ReportHelpers.CloseRecordsetEx(MRs_Object)
@@ -426,7 +426,7 @@ Partial Public Class frmPowerSearchWizard
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MS_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseConnection(MObj_Connection)
                 Else
                     Call ReportHelpers.CloseDBConnectionEx(MObj_Connection)
@@ -496,7 +496,7 @@ Partial Public Class frmPowerSearchWizard
 
                     ' When no computer name can be taken from the path, the entry stands for a
                     ' whole computer and is labelled " (All Shares)", e.g. "FS01 (All Shares)".
-                    If ReportHelpers.GetComputerNameFromUncPath(strName, strIsComputerName) = False Then
+                    If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strName, strIsComputerName) = False Then
 
                         strIsComputerName = strName
                         strComputerName = " (All Shares)"

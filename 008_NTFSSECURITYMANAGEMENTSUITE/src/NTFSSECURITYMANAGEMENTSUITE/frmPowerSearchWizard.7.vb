@@ -37,7 +37,7 @@ Partial Public Class frmPowerSearchWizard
                     If InStr(ServerName, "\") <> 0 Then
                         ServerName = Mid(ServerName, InStr(ServerName, "\") + 1)
                     End If
-                    strServNameList += ReportHelpers.Quotes(("\\" & ServerName)) & ","
+                    strServNameList += NTFSSecurityManagementSuiteCommon.mGlob.Quotes(("\\" & ServerName)) & ","
                 Next
             End If
         End If
@@ -244,18 +244,18 @@ Partial Public Class frmPowerSearchWizard
         Dim strQuery As String = String.Empty
         Dim strData() As String
         If ADConnectionManager.BackEndDatabase = emBackEndDataBase.AccessDB Then
-            If ReportHelpers.ISEmpty(strFilter) Then
-                strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]  = " & ReportHelpers.Quotes(("\\" & ServerName))
+            If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilter) Then
+                strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]  = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(("\\" & ServerName))
             Else
-                strData = {"Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]  = ", ReportHelpers.Quotes(("\\" & ServerName)), " And [Account Type] in (", strFilter, ") order by [Account Name]"}
+                strData = {"Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]  = ", NTFSSecurityManagementSuiteCommon.mGlob.Quotes(("\\" & ServerName)), " And [Account Type] in (", strFilter, ") order by [Account Name]"}
                 strQuery = String.Concat(strData)
             End If
         ElseIf ADConnectionManager.BackEndDatabase = emBackEndDataBase.SQLDB Then
-            If ReportHelpers.ISEmpty(strFilter) Then
-                strData = {"Select [Account Name],[Account Type],[ServerName] from [", strDBName, "].dbo.[", ADConnectionManager.GetSQLTablesName, "EnumerationtblAllAccounts] where [ServerName] = ", ReportHelpers.Quotes("\\" & ServerName)}
+            If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilter) Then
+                strData = {"Select [Account Name],[Account Type],[ServerName] from [", strDBName, "].dbo.[", ADConnectionManager.GetSQLTablesName, "EnumerationtblAllAccounts] where [ServerName] = ", NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)}
                 strQuery = String.Concat(strData)
             Else
-                strData = {"Select [Account Name],[Account Type],[ServerName] from [", strDBName, "].dbo.[", ADConnectionManager.GetSQLTablesName, "EnumerationtblAllAccounts] where [ServerName] = ", ReportHelpers.Quotes("\\" & ServerName), " And [Account Type] in (", strFilter, ") order by [Account Name]"}
+                strData = {"Select [Account Name],[Account Type],[ServerName] from [", strDBName, "].dbo.[", ADConnectionManager.GetSQLTablesName, "EnumerationtblAllAccounts] where [ServerName] = ", NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName), " And [Account Type] in (", strFilter, ") order by [Account Name]"}
                 strQuery = String.Concat(strData)
             End If
         End If
@@ -313,8 +313,8 @@ Partial Public Class frmPowerSearchWizard
 
                 For Each ServerName As String In ListofServerNames
                     If Not String.IsNullOrEmpty(ServerName) Then
-                        Dim strQry As String = "Select * from [" & ADConnectionManager.GetSQLTablesName() & ImportedDataBaseName & "tblStatus] where [Src] = " & ReportHelpers.Quotes("\\" & ServerName)
-                        strQry = strQry & "  And [ReportName] = " & ReportHelpers.Quotes(Server)
+                        Dim strQry As String = "Select * from [" & ADConnectionManager.GetSQLTablesName() & ImportedDataBaseName & "tblStatus] where [Src] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
+                        strQry = strQry & "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(Server)
                         If ReportHelpers.HasData(strQry, strDBName) = False Then
                             blnValue = True
 
@@ -383,7 +383,7 @@ Partial Public Class frmPowerSearchWizard
         If bPowerSearchGlobalGrps = True Then
             strDBName = strDBName & "'Global Group',"
         End If
-        If Not ReportHelpers.ISEmpty(strDBName) Then strDBName = Microsoft.VisualBasic.Left(strDBName, Len(strDBName) - 1)
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDBName) Then strDBName = Microsoft.VisualBasic.Left(strDBName, Len(strDBName) - 1)
 
         Call ResetFilterState()
     End Sub
@@ -413,17 +413,17 @@ Partial Public Class frmPowerSearchWizard
             lstServerValues.Add("\\" & servername1)
         Next
 
-        If Not ReportHelpers.ISEmpty(strServerNames) Then strServerNames = Microsoft.VisualBasic.Left(strServerNames, Len(strServerNames) - 1)
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strServerNames) Then strServerNames = Microsoft.VisualBasic.Left(strServerNames, Len(strServerNames) - 1)
 
         If ADConnectionManager.BackEndDatabase = emBackEndDataBase.AccessDB Then
-            If ReportHelpers.ISEmpty(strFilter) Then
+            If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilter) Then
                 strQuery = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in ( " & strServerNames & ")"
             Else
                 strData = {"Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in (", strServerNames, ")  And [Account Type] in (", strFilter, ") order by [Account Name]"}
                 strQuery = String.Concat(strData)
             End If
         ElseIf ADConnectionManager.BackEndDatabase = emBackEndDataBase.SQLDB Then
-            If ReportHelpers.ISEmpty(strFilter) Then
+            If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilter) Then
                 strData = {"Select distinct [Account Name],[Account Type],[ServerName] from [", strDBName, "].dbo.[", ADConnectionManager.GetSQLTablesName, "EnumerationtblAllAccounts] where [ServerName] in ( ", strServerNames, ")"}
                 strQuery = String.Concat(strData)
             Else
@@ -483,7 +483,7 @@ Partial Public Class frmPowerSearchWizard
                 GridSearchResults.Rows.Add(LCase(strAcntName))
                 AccountTextBox.Text = String.Empty
             Else
-                MessageBox.Show(ReportHelpers.Quotes(strAcntName) & " already exists in the list.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show(NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strAcntName) & " already exists in the list.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
         Else
             MessageBox.Show("Enter a valid account name in domain \account name format.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)

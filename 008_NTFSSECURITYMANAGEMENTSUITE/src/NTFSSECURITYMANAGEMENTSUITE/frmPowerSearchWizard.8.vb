@@ -163,11 +163,11 @@ Partial Public Class frmPowerSearchWizard
                 If (BackEndDatabase = V.Database.MsAccess) Then
 
                     objRecordSet = CreateObject("ADODB.Recordset")
-                    blnIsRecordSetOpened = ReportHelpers.OpenRecordSet(objRecordSet, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strTaskName), objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
+                    blnIsRecordSetOpened = ReportHelpers.OpenRecordSet(objRecordSet, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName), objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
 
                 ElseIf (BackEndDatabase = V.Database.MsSQL) Then
 
-                    blnIsRecordSetOpened = mGlob.OpenRecordsetEx(objConnection, objRecordSet, "Select * from [" & GetSQLTablesName() & strResName & "tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                    blnIsRecordSetOpened = mGlob.OpenRecordsetEx(objConnection, objRecordSet, "Select * from [" & GetSQLTablesName() & strResName & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
                 End If
 
                 If blnIsRecordSetOpened = True Then
@@ -183,7 +183,7 @@ Partial Public Class frmPowerSearchWizard
                         ' Each host becomes a UNC name, quoted by ReportHelpers.Quotes and
                         ' followed by a comma. Hosts FS01 and FS02 build
                         ' Quotes("\\FS01"),Quotes("\\FS02"), with a trailing comma.
-                        strServers = (strServers & ReportHelpers.Quotes("\\" + strServerName) & ",")
+                        strServers = (strServers & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" + strServerName) & ",")
                         objRecordSet.MoveNext()
                     Loop
 
@@ -235,7 +235,7 @@ Partial Public Class frmPowerSearchWizard
         blnHideIdenticalPermissions = False
 
         ' With neither a report ID nor a task name, no query runs.
-        If (ReportHelpers.ISEmpty(strReportID) = False Or ReportHelpers.ISEmpty(strTaskName) = False) Then
+        If (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strReportID) = False Or NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strTaskName) = False) Then
 
             If BackEndDatabase = V.Database.MsAccess Then
 
@@ -253,15 +253,15 @@ Partial Public Class frmPowerSearchWizard
                 strSQL = "SELECT * FROM [" & GetSQLTablesName() & strResName & "tblFolderPermReportLevelOptions] "
 
                 ' The filter is on ReportID only, on TaskName only, or on both joined with AND.
-                If (ReportHelpers.ISEmpty(strReportID) = False) Then
-                    strWhere = "WHERE [ReportID] = " & ReportHelpers.Quotes(strReportID)
+                If (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strReportID) = False) Then
+                    strWhere = "WHERE [ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID)
                 End If
 
-                If (ReportHelpers.ISEmpty(strTaskName) = False) Then
-                    If (ReportHelpers.ISEmpty(strWhere) = False) Then
-                        strWhere = strWhere & " AND [TaskName] = " & ReportHelpers.Quotes(strTaskName)
+                If (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strTaskName) = False) Then
+                    If (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strWhere) = False) Then
+                        strWhere = strWhere & " AND [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName)
                     Else
-                        strWhere = " WHERE [TaskName] = " & ReportHelpers.Quotes(strTaskName)
+                        strWhere = " WHERE [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName)
                     End If
                 End If
 

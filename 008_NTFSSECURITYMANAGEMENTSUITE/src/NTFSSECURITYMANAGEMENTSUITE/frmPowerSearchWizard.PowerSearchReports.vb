@@ -43,13 +43,13 @@ Partial Public Class frmPowerSearchWizard
         If ADConnectionManager.BackEndDatabase = 0 Then
             objMyConn = CreateObject("ADODB.Connection")
             'Zap Table before saving Scope Level information  
-            ReportHelpers.DeleteTableRows("tblSharedFoldersList", strDBFullPath, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+            ReportHelpers.DeleteTableRows("tblSharedFoldersList", strDBFullPath, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             ' The task's rows are deleted before the connection opens. If the open fails, the task
             ' is left with no shared-folder rows at all.
             blnIsDBOpened = ReportHelpers.OpenConnection(objMyConn, strDBFullPath)
         Else
             'Zap Table before saving Scope Level information  
-            ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & Tabborderlevel & "tblSharedFoldersList]", strDBFullPath, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+            ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & Tabborderlevel & "tblSharedFoldersList]", strDBFullPath, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             blnIsDBOpened = ReportHelpers.OpenDBConnectionEx(objMyConn, strDBFullPath)
         End If
         If blnIsDBOpened Then
@@ -79,7 +79,7 @@ Partial Public Class frmPowerSearchWizard
                             ss = DataGridView.Rows(intLoop).Cells(0).Value.Split("(")
                             DataGridView.Rows(intLoop).Cells(0).Value = ss(0).Trim()
                         End If
-                        If ReportHelpers.GetComputerNameFromUncPath(DataGridView.Rows(intLoop).Cells(0).Value, strServerName) Then
+                        If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(DataGridView.Rows(intLoop).Cells(0).Value, strServerName) Then
                             ' The server is the text between the leading "\\" and the next "\".
                             ' For "\\srv1\share", InStr(3, ..., "\") returns 7, and Mid(..., 3, 4)
                             ' gives "srv1".
@@ -184,15 +184,15 @@ Partial Public Class frmPowerSearchWizard
         Dim NotExactperm As String
 
 
-        If Not ReportHelpers.ISEmpty(strDBFullPath) And Not ReportHelpers.ISEmpty(strReportID) Then
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDBFullPath) And Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strReportID) Then
             If ADConnectionManager.BackEndDatabase = 0 Then
-                ReportHelpers.DeleteTableRows("[tblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.DeleteTableRows("[tblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
                 CnMain = CreateObject("ADODB.Connection")
                 blnIsDBOpened = ReportHelpers.OpenConnection(CnMain, strDBFullPath)
             Else
                 ' On the SQL back end, the table name carries the "PowerSearch" prefix, unlike the
                 ' Access table.
-                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
                 blnIsDBOpened = ReportHelpers.OpenDBConnectionEx(CnMain, strDBFullPath)
             End If
             If blnIsDBOpened Then
@@ -275,14 +275,14 @@ L1:
             If ADConnectionManager.BackEndDatabase = 0 Then
                 CnMain = CreateObject("ADODB.Connection")
                 blnIsDBOpened = ReportHelpers.OpenConnection(CnMain, StartupModule.GObj_DataHandler.DbName("Power Search"))
-                strSQL = "Update [tblHostsListForObjectEnum] Set [TaskName]=" & ReportHelpers.Quotes(strNewTaskName) & "where [TaskName]=" & ReportHelpers.Quotes(_lastSearchTerm)
+                strSQL = "Update [tblHostsListForObjectEnum] Set [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strNewTaskName) & "where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_lastSearchTerm)
 
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                 blnIsDBOpened = ReportHelpers.OpenDBConnectionEx(CnMain, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 ' On SQL Server, the table name is built from the global prefix plus the Power
                 ' Search resource name.
                 strTableName = StartupModule.GObj_DataHandler.GetTableResName("Power Search")
-                strSQL = "Update [" & ADConnectionManager.GetSQLTablesName & strTableName & "tblHostsListForObjectEnum] Set [TaskName]=" & ReportHelpers.Quotes(strNewTaskName) & "where [TaskName]=" & ReportHelpers.Quotes(_lastSearchTerm)
+                strSQL = "Update [" & ADConnectionManager.GetSQLTablesName & strTableName & "tblHostsListForObjectEnum] Set [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strNewTaskName) & "where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_lastSearchTerm)
 
             End If
             If blnIsDBOpened Then
@@ -311,12 +311,12 @@ L1:
             If ADConnectionManager.BackEndDatabase = 0 Then
                 CnMain = CreateObject("ADODB.Connection")
                 blnIsDBOpened = ReportHelpers.OpenConnection(CnMain, StartupModule.GObj_DataHandler.DbName("Power Search"))
-                strSQL = "Update [tblReportHostInputSettings] Set [TaskName]=" & ReportHelpers.Quotes(strNewTaskName) & "where [TaskName]=" & ReportHelpers.Quotes(_lastSearchTerm)
+                strSQL = "Update [tblReportHostInputSettings] Set [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strNewTaskName) & "where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_lastSearchTerm)
 
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                 blnIsDBOpened = ReportHelpers.OpenDBConnectionEx(CnMain, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 strTableName = StartupModule.GObj_DataHandler.GetTableResName("Power Search")
-                strSQL = "Update [" & ADConnectionManager.GetSQLTablesName & strTableName & "tblReportHostInputSettings] Set [TaskName]=" & ReportHelpers.Quotes(strNewTaskName) & "where [TaskName]=" & ReportHelpers.Quotes(_lastSearchTerm)
+                strSQL = "Update [" & ADConnectionManager.GetSQLTablesName & strTableName & "tblReportHostInputSettings] Set [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strNewTaskName) & "where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_lastSearchTerm)
 
             End If
 
@@ -350,13 +350,13 @@ L1:
             If ADConnectionManager.BackEndDatabase = 0 Then
                 ' The target is always the Power Search store. Only the table varies with
                 ' strTableName.
-                ReportHelpers.DeleteTableRows(strTableName, StartupModule.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.DeleteTableRows(strTableName, StartupModule.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
                 CnPerm = CreateObject("ADODB.Connection")
                 blnIsDBOpened = ReportHelpers.OpenConnection(CnPerm, StartupModule.GObj_DataHandler.DbName("Power Search"))
             Else
                 ' On SQL Server, the table name gains the global prefix and "PowerSearch" ahead of
                 ' strTableName.
-                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "PowerSearch" & strTableName & "]", StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "PowerSearch" & strTableName & "]", StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
                 blnIsDBOpened = ReportHelpers.OpenDBConnectionEx(CnPerm, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If blnIsDBOpened Then

@@ -26,11 +26,11 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                 ' The delete runs before the connection opens. If opening then fails, the task is
                 ' left with no replace-levels row.
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    ReportHelpers.DeleteTableRows("tblReplaceLevels", StartupModule.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & ReportHelpers.Quotes(Taskname))
+                    ReportHelpers.DeleteTableRows("tblReplaceLevels", StartupModule.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(Taskname))
                     cn = CreateObject("ADODB.Connection")
                     bCheck1 = ReportHelpers.OpenConnection(cn, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
                 Else
-                    ReportHelpers.ZapSQLTable("[PermissionManagertblReplaceLevels]", StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & ReportHelpers.Quotes(Taskname))
+                    ReportHelpers.ZapSQLTable("[PermissionManagertblReplaceLevels]", StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(Taskname))
                     bCheck1 = ReportHelpers.OpenDBConnectionEx(cn, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
                 End If
 
@@ -98,11 +98,11 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
             Try
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    ReportHelpers.DeleteTableRows("tblReplaceoptions", StartupModule.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & ReportHelpers.Quotes(Taskname))
+                    ReportHelpers.DeleteTableRows("tblReplaceoptions", StartupModule.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(Taskname))
                     cn = CreateObject("ADODB.Connection")
                     bCheck1 = ReportHelpers.OpenConnection(cn, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
                 Else
-                    ReportHelpers.ZapSQLTable("[PermissionManagertblReplaceoptions]", StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & ReportHelpers.Quotes(Taskname))
+                    ReportHelpers.ZapSQLTable("[PermissionManagertblReplaceoptions]", StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(Taskname))
                     bCheck1 = ReportHelpers.OpenDBConnectionEx(cn, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
                 End If
 
@@ -164,9 +164,9 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                     If ADConnectionManager.BackEndDatabase = 0 Then
                         rs = CreateObject("ADODB.Recordset")
                         ' Only TaskName is selected, since it is the only field rewritten.
-                        bcheck = ReportHelpers.OpenRecordSet(rs, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & ReportHelpers.Quotes(_copyFromAccount), cn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
+                        bcheck = ReportHelpers.OpenRecordSet(rs, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_copyFromAccount), cn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                     ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                        bcheck = mGlob.OpenRecordsetEx(cn, rs, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & ReportHelpers.Quotes(_copyFromAccount))
+                        bcheck = mGlob.OpenRecordsetEx(cn, rs, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_copyFromAccount))
                     End If
 
                     If bcheck Then
@@ -208,13 +208,13 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     cn = CreateObject("ADODB.Connection")
                     bCheck1 = ReportHelpers.OpenConnection(cn, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
-                    SQLStr = "Update [tblReplaceReportHostInputSettings] Set [TaskName]=" & ReportHelpers.Quotes(newTaskname) & "where [TaskName]=" & ReportHelpers.Quotes(_copyFromAccount)
+                    SQLStr = "Update [tblReplaceReportHostInputSettings] Set [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(newTaskname) & "where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_copyFromAccount)
                 ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                     bCheck1 = ReportHelpers.OpenDBConnectionEx(cn, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
                     ' On SQL Server the table prefix comes from GetTableResName, not from a fixed
                     ' string as in the Save methods.
                     tablename = StartupModule.GObj_DataHandler.GetTableResName("Permission Manager")
-                    SQLStr = "Update [" & tablename & "tblReplaceReportHostInputSettings] Set [TaskName]=" & ReportHelpers.Quotes(newTaskname) & "where [TaskName]=" & ReportHelpers.Quotes(_copyFromAccount)
+                    SQLStr = "Update [" & tablename & "tblReplaceReportHostInputSettings] Set [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(newTaskname) & "where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_copyFromAccount)
                 End If
 
                 ' SQLStr is only built for BackEndDatabase 0 or 1. For any other value bCheck1
@@ -251,13 +251,13 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                 If bCheck1 Then
 
                     Dim SQLStr As String
-                    SQLStr = "Update [tblHostsListForObjectEnum] Set [TaskName]=" & ReportHelpers.Quotes(newTaskname) & "where [TaskName]=" & ReportHelpers.Quotes(_copyFromAccount)
+                    SQLStr = "Update [tblHostsListForObjectEnum] Set [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(newTaskname) & "where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_copyFromAccount)
 
                     If ADConnectionManager.BackEndDatabase = 0 Then
                         rs = CreateObject("ADODB.Recordset")
-                        bcheck = ReportHelpers.OpenRecordSet(rs, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & ReportHelpers.Quotes(_copyFromAccount), cn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
+                        bcheck = ReportHelpers.OpenRecordSet(rs, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_copyFromAccount), cn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                     ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                        bcheck = mGlob.OpenRecordsetEx(cn, rs, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & ReportHelpers.Quotes(_copyFromAccount))
+                        bcheck = mGlob.OpenRecordsetEx(cn, rs, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_copyFromAccount))
                     End If
                     ' No rows is not an error: EOF is already true and the recordset is still
                     ' closed.
@@ -298,13 +298,13 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     cn = CreateObject("ADODB.Connection")
                     bCheck1 = ReportHelpers.OpenConnection(cn, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
-                    SQLStr = "Update [tblReplaceHostsListForObjectEnum] Set [TaskName]=" & ReportHelpers.Quotes(newTaskname) & "where [TaskName]=" & ReportHelpers.Quotes(_copyFromAccount)
+                    SQLStr = "Update [tblReplaceHostsListForObjectEnum] Set [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(newTaskname) & "where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_copyFromAccount)
                 ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                     bCheck1 = ReportHelpers.OpenDBConnectionEx(cn, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
                     ' The SQL Server table name is the GetTableResName prefix joined directly to
                     ' "tblReplaceHostsListForObjectEnum" inside the brackets.
                     tablename = StartupModule.GObj_DataHandler.GetTableResName("Permission Manager")
-                    SQLStr = "Update [" & tablename & "tblReplaceHostsListForObjectEnum] Set [TaskName]=" & ReportHelpers.Quotes(newTaskname) & "where [TaskName]=" & ReportHelpers.Quotes(_copyFromAccount)
+                    SQLStr = "Update [" & tablename & "tblReplaceHostsListForObjectEnum] Set [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(newTaskname) & "where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_copyFromAccount)
                 End If
 
                 If bCheck1 Then

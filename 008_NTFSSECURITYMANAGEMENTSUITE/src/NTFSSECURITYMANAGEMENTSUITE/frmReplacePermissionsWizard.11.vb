@@ -23,12 +23,12 @@ Partial Public Class frmReplacePermissionsWizard
 
             If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
                 ReportHelpers.DeleteTableRows("tblReplaceSearchReports", StartupModule.GObj_DataHandler.DbName("Permission Manager"),
-                "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
                 CreateApp = CreateObject("ADODB.Connection")
                 ADLogWrite = ReportHelpers.OpenConnection(CreateApp, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
             Else
                 ReportHelpers.ZapSQLTable("[PermissionManagertblReplaceSearchReports]", StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"),
-                "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
                 ADLogWrite = ReportHelpers.OpenDBConnectionEx(CreateApp, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If ADLogWrite Then
@@ -93,12 +93,12 @@ Partial Public Class frmReplacePermissionsWizard
 
             If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
                 ReportHelpers.DeleteTableRows("tblReplaceSelectedApplyontoOption", StartupModule.GObj_DataHandler.DbName("Permission Manager"),
-                "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
                 CreateApp = CreateObject("ADODB.Connection")
                 ADLogWrite = ReportHelpers.OpenConnection(CreateApp, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
             Else
                 ReportHelpers.ZapSQLTable("[PermissionManagertblReplaceSelectedApplyontoOption]", StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"),
-                "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
                 ADLogWrite = ReportHelpers.OpenDBConnectionEx(CreateApp, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If ADLogWrite Then
@@ -153,12 +153,12 @@ Partial Public Class frmReplacePermissionsWizard
 
             If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
                 ReportHelpers.DeleteTableRows("tblReplaceSelectedPermissions", StartupModule.GObj_DataHandler.DbName("Permission Manager"),
-                "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
                 CreateApp = CreateObject("ADODB.Connection")
                 ADLogWrite = ReportHelpers.OpenConnection(CreateApp, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
             Else
                 ReportHelpers.ZapSQLTable("[PermissionManagertblReplaceSelectedPermissions]", StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"),
-                "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
                 ADLogWrite = ReportHelpers.OpenDBConnectionEx(CreateApp, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If ADLogWrite Then
@@ -296,7 +296,7 @@ Partial Public Class frmReplacePermissionsWizard
             If ReportHelpers.OpenConnection(CreateApp, strDBFullPath) Then
                 If ReportHelpers.OpenRecordSet(AddApp,
                                "SELECT * FROM [tblFolderPermReportLevelOptions] " &
-                               "WHERE [TaskName] = " & ReportHelpers.Quotes(strReportID), CreateApp,
+                               "WHERE [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID), CreateApp,
                                ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly) Then
                     If Not (AddApp.EOF) Then
                         blnHideIdenticalPermissions = IIf(AddApp("Hide Identical Permissions").Value = "Y", True, False)
@@ -311,7 +311,7 @@ Partial Public Class frmReplacePermissionsWizard
             If ReportHelpers.OpenDBConnectionEx(CreateApp, strDBFullPath) Then
                 If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(CreateApp, AddApp,
                                "SELECT * FROM [PowerSearchtblFolderPermReportLevelOptions] " &
-                               "WHERE [TaskName] = " & ReportHelpers.Quotes(strReportID)) Then
+                               "WHERE [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID)) Then
 
                     If Not (AddApp.EOF) Then
                         blnHideIdenticalPermissions = IIf(AddApp("Hide Identical Permissions").Value = "Y", True, False)

@@ -27,17 +27,17 @@ Partial Public Class frmReplacePermissionsWizard
 
         Try
 
-            If ADConnectionManager.BackEndDatabase = eBackendDatabase.eMDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' The Access back end uses the bare table name. SQL Server uses the same table
                 ' with a "PermissionManager" prefix, so both branches must be changed together.
                 NtfsSecurityReports.ReportHelpers.DeleteTableRows("tblReplaceSelectedAceTypes", _
-                             NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " + NtfsSecurityReports.ReportHelpers.Quotes(strTaskName))
+                             NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " + NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
                 objDBConnection = CreateObject("ADODB.Connection")
                 blnReturn = NtfsSecurityReports.ReportHelpers.OpenConnection(objDBConnection, _
                              NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Permission Manager"))
             Else
                 NtfsSecurityReports.ReportHelpers.ZapSQLTable("[PermissionManagertblReplaceSelectedAceTypes]", _
-                             NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " + NtfsSecurityReports.ReportHelpers.Quotes(strTaskName))
+                             NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " + NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
                 blnReturn = NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(objDBConnection, NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
 
@@ -45,7 +45,7 @@ Partial Public Class frmReplacePermissionsWizard
             ' The delete above has already run, so if the connection cannot be opened the task
             ' ends up with no rows at all.
             If blnReturn Then
-                If ADConnectionManager.BackEndDatabase = eBackendDatabase.eMDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objDBRecordset = CreateObject("ADODB.Recordset")
                     blnIsOpen = NtfsSecurityReports.ReportHelpers.OpenRecordSet(objDBRecordset, _
                                 "Select * from [tblReplaceSelectedAceTypes] where 1=2", _
@@ -67,14 +67,14 @@ Partial Public Class frmReplacePermissionsWizard
                         objDBRecordset("Name") = strAceName
                         objDBRecordset.Update()
                     End If
-                    If ADConnectionManager.BackEndDatabase = eBackendDatabase.eMDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         NtfsSecurityReports.ReportHelpers.CloseRecordset(objDBRecordset, True)
                     Else
                         NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(objDBRecordset)
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = eBackendDatabase.eMDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     NtfsSecurityReports.ReportHelpers.CloseConnection(objDBConnection)
                 Else
                     NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(objDBConnection)
@@ -117,7 +117,7 @@ Partial Public Class frmReplacePermissionsWizard
 
         ' This sub only ever talks to the Access back end. Its rows are keyed by ReportID, not by
         ' TaskName.
-        NtfsSecurityReports.ReportHelpers.DeleteTableRows("tblSharedFoldersList", strDBName, "[ReportID] = " + NtfsSecurityReports.ReportHelpers.Quotes(strReportID))
+        NtfsSecurityReports.ReportHelpers.DeleteTableRows("tblSharedFoldersList", strDBName, "[ReportID] = " + NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID))
 
         objDBConnection = CreateObject("ADODB.Connection")
 
@@ -213,22 +213,22 @@ Partial Public Class frmReplacePermissionsWizard
 
         ' If the back end is neither eMDB nor eMSSQL, nothing is deleted or written, because
         ' blnReturn stays False.
-        If ADConnectionManager.BackEndDatabase = eBackendDatabase.eMDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             DbCon = CreateObject("ADODB.Connection")
-            NtfsSecurityReports.ReportHelpers.DeleteTableRows("tblReplaceSharedFoldersList", strDBName, "[TaskName] = " + NtfsSecurityReports.ReportHelpers.Quotes(strTaskName))
+            NtfsSecurityReports.ReportHelpers.DeleteTableRows("tblReplaceSharedFoldersList", strDBName, "[TaskName] = " + NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             blnReturn = NtfsSecurityReports.ReportHelpers.OpenConnection(DbCon, strDBName)
-        ElseIf ADConnectionManager.BackEndDatabase = eBackendDatabase.eMSSQL Then
-            NtfsSecurityReports.ReportHelpers.ZapSQLTable("[" & strTablePrefix & "tblReplaceSharedFoldersList]", strDBName, "[TaskName] = " + NtfsSecurityReports.ReportHelpers.Quotes(strTaskName))
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+            NtfsSecurityReports.ReportHelpers.ZapSQLTable("[" & strTablePrefix & "tblReplaceSharedFoldersList]", strDBName, "[TaskName] = " + NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             blnReturn = NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(DbCon, strDBName)
         End If
 
         If blnReturn Then
 
-            If ADConnectionManager.BackEndDatabase = eBackendDatabase.eMDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Rs = CreateObject("ADODB.Recordset")
                 blnIsOpen = NtfsSecurityReports.ReportHelpers.OpenRecordSet(Rs, "Select * from [tblReplaceSharedFoldersList] where 1=2", _
                          DbCon, NtfsSecurityReports.ReportHelpers.CursorTypes.adOpenForwardOnly, NtfsSecurityReports.ReportHelpers.LockTypes.adLockOptimistic)
-            ElseIf ADConnectionManager.BackEndDatabase = eBackendDatabase.eMSSQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnIsOpen = OpenRecordsetEx(DbCon, Rs, "Select * from [" & strTablePrefix & "tblReplaceSharedFoldersList] where 1=2")
             End If
 
@@ -269,7 +269,7 @@ Partial Public Class frmReplacePermissionsWizard
                     Rs.Update()
                 Next
 
-                If ADConnectionManager.BackEndDatabase = eBackendDatabase.eMDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     NtfsSecurityReports.ReportHelpers.CloseRecordset(Rs, True)
                 Else
                     NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(Rs)
@@ -278,7 +278,7 @@ Partial Public Class frmReplacePermissionsWizard
             End If
 
 
-            If ADConnectionManager.BackEndDatabase = eBackendDatabase.eMDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 NtfsSecurityReports.ReportHelpers.CloseConnection(DbCon)
             Else
                 NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(DbCon)
@@ -317,21 +317,21 @@ Partial Public Class frmReplacePermissionsWizard
 
         ' Unlike SaveSharedFoldersForReplace, the delete runs even when the list is empty, which
         ' clears the task's accounts.
-        If ADConnectionManager.BackEndDatabase = eBackendDatabase.eMDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             NtfsSecurityReports.ReportHelpers.DeleteTableRows("tblReplaceUserAccountsList", _
-                 strDBName, "[TaskName] = " + NtfsSecurityReports.ReportHelpers.Quotes(strTaskName))
+                 strDBName, "[TaskName] = " + NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             objDBConnection = CreateObject("ADODB.Connection")
             blnRet = NtfsSecurityReports.ReportHelpers.OpenConnection(objDBConnection, _
                      strDBName)
         Else
             NtfsSecurityReports.ReportHelpers.ZapSQLTable("[PermissionManagertblReplaceUserAccountsList]", _
-                 strDBName, "[TaskName] = " + NtfsSecurityReports.ReportHelpers.Quotes(strTaskName))
+                 strDBName, "[TaskName] = " + NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             blnRet = NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(objDBConnection, _
                      strDBName)
         End If
 
         If blnRet Then
-            If ADConnectionManager.BackEndDatabase = eBackendDatabase.eMDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objDBRecordset = CreateObject("ADODB.Recordset")
                 blnIsOpen = NtfsSecurityReports.ReportHelpers.OpenRecordSet(objDBRecordset, _
                             "Select * from [tblReplaceUserAccountsList] where 1=2", _
@@ -349,7 +349,7 @@ Partial Public Class frmReplacePermissionsWizard
                     objDBRecordset.AddNew()
                     ' TaskName is written only when it has non-blank text. A blank name leaves the
                     ' column to the table's default.
-                    If Not NtfsSecurityReports.ReportHelpers.ISEmpty(Trim(strTaskName)) Then
+                    If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(strTaskName)) Then
                         objDBRecordset("TaskName").Value = strTaskName
                     End If
                     objDBRecordset("ServerName").Value = strHostName
@@ -358,13 +358,13 @@ Partial Public Class frmReplacePermissionsWizard
                     objDBRecordset.Update()
                 Next
 
-                If ADConnectionManager.BackEndDatabase = eBackendDatabase.eMDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     NtfsSecurityReports.ReportHelpers.CloseRecordset(objDBRecordset, True)
                 Else
                     NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(objDBRecordset)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = eBackendDatabase.eMDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 NtfsSecurityReports.ReportHelpers.CloseConnection(objDBConnection)
             Else
                 NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(objDBConnection)
@@ -374,12 +374,12 @@ Partial Public Class frmReplacePermissionsWizard
         ' Every recordset and connection is closed a second time here, after the block above. Any
         ' change to the close helpers has to cope with objects that are already closed, or that
         ' are Nothing when opening failed.
-        If ADConnectionManager.BackEndDatabase = eBackendDatabase.eMDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             NtfsSecurityReports.ReportHelpers.CloseRecordset(objDBRecordset, True)
         Else
             NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(objDBRecordset)
         End If
-        If ADConnectionManager.BackEndDatabase = eBackendDatabase.eMDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             NtfsSecurityReports.ReportHelpers.CloseConnection(objDBConnection)
         Else
             NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(objDBConnection)
@@ -417,22 +417,22 @@ Partial Public Class frmReplacePermissionsWizard
 
         ' The delete runs even when the grid holds only the prompt row, so saving an empty grid
         ' removes the task's accounts.
-        If ADConnectionManager.BackEndDatabase = eBackendDatabase.eMDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             NtfsSecurityReports.ReportHelpers.DeleteTableRows("tblReplaceAccountsList", _
-                 strDBName, "[TaskName] = " + NtfsSecurityReports.ReportHelpers.Quotes(strTaskName))
+                 strDBName, "[TaskName] = " + NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             objDBConnection = CreateObject("ADODB.Connection")
             blnRet = NtfsSecurityReports.ReportHelpers.OpenConnection(objDBConnection, _
                      strDBName)
         Else
             NtfsSecurityReports.ReportHelpers.ZapSQLTable("[PermissionManagertblReplaceAccountsList]", _
-                 strDBName, "[TaskName] = " + NtfsSecurityReports.ReportHelpers.Quotes(strTaskName))
+                 strDBName, "[TaskName] = " + NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             blnRet = NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(objDBConnection, _
                      strDBName)
         End If
 
 
         If blnRet Then
-            If ADConnectionManager.BackEndDatabase = eBackendDatabase.eMDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objDBRecordset = CreateObject("ADODB.Recordset")
                 blnIsOpen = NtfsSecurityReports.ReportHelpers.OpenRecordSet(objDBRecordset, _
                             "Select * from [tblReplaceAccountsList] where 1=2", _
@@ -452,13 +452,13 @@ Partial Public Class frmReplacePermissionsWizard
                         Continue For
                     End If
                     objDBRecordset.AddNew()
-                    If Not NtfsSecurityReports.ReportHelpers.ISEmpty(Trim(strTaskName)) Then
+                    If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(strTaskName)) Then
                         objDBRecordset("TaskName").Value = strTaskName
                     End If
 
                     ' strHostName is only filled while it is empty. Once the first row's Tag has
                     ' set it, that value is reused for every later row.
-                    If NtfsSecurityReports.ReportHelpers.ISEmpty(strHostName) Then
+                    If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strHostName) Then
                         strHostName = objListView.Rows.Item(intCnt).Tag
                     End If
 
@@ -470,7 +470,7 @@ Partial Public Class frmReplacePermissionsWizard
                     objDBRecordset.Update()
                 Next
 
-                If ADConnectionManager.BackEndDatabase = eBackendDatabase.eMDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     NtfsSecurityReports.ReportHelpers.CloseRecordset(objDBRecordset, True)
                 Else
                     NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(objDBRecordset)
@@ -478,7 +478,7 @@ Partial Public Class frmReplacePermissionsWizard
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = eBackendDatabase.eMDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 NtfsSecurityReports.ReportHelpers.CloseConnection(objDBConnection)
             Else
                 NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(objDBConnection)
@@ -488,12 +488,12 @@ Partial Public Class frmReplacePermissionsWizard
         ' This second close of the recordset and connection follows the same rule as in
         ' SaveUserAccountsListForReplace: the close helpers must accept objects that are already
         ' closed or are Nothing.
-        If ADConnectionManager.BackEndDatabase = eBackendDatabase.eMDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             NtfsSecurityReports.ReportHelpers.CloseRecordset(objDBRecordset, True)
         Else
             NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(objDBRecordset)
         End If
-        If ADConnectionManager.BackEndDatabase = eBackendDatabase.eMDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             NtfsSecurityReports.ReportHelpers.CloseConnection(objDBConnection)
         Else
             NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(objDBConnection)

@@ -29,7 +29,7 @@ Partial Public Class frmReplacePermissionsWizard
             ' This task's rows are removed before any insert, so each save replaces the task's
             ' account list instead of adding to it. An empty list view therefore leaves the task
             ' with no rows.
-            NtfsSecurityReports.ReportHelpers.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & NtfsSecurityReports.ReportHelpers.Quotes(strTaskName))
+            NtfsSecurityReports.ReportHelpers.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             If NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(objDBConnection, strDBName) Then
                 ' The "where 1=2" filter returns no rows but carries the table's columns, so
                 ' AddNew can append new rows without reading existing ones. The other "where 1=2"
@@ -39,7 +39,7 @@ Partial Public Class frmReplacePermissionsWizard
                         objList.AddNew()
                         ' TaskName is set only when it is not blank, so a blank task name leaves
                         ' the column at its default.
-                        If NtfsSecurityReports.ReportHelpers.ISEmpty(Trim(strTaskName)) = False Then objList("TaskName").Value = strTaskName
+                        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(strTaskName)) = False Then objList("TaskName").Value = strTaskName
                         objList("ServerName").Value = strHostName
                         objList("Account Name").Value = objListView.Items(lngIndex).Text
                         objList("ReportID").Value = strReportID
@@ -76,12 +76,12 @@ Partial Public Class frmReplacePermissionsWizard
         Dim objList As Object = Nothing
         Dim strEntry As String = String.Empty
         Try
-            NtfsSecurityReports.ReportHelpers.ZapSQLTable("[PermissionManagertblReplaceUserAccountsList]", strDBName, "[TaskName] = " & NtfsSecurityReports.ReportHelpers.Quotes(strTaskName))
+            NtfsSecurityReports.ReportHelpers.ZapSQLTable("[PermissionManagertblReplaceUserAccountsList]", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             If NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(objDBConnection, strDBName) Then
                 If OpenRecordsetEx(objDBConnection, objList, "Select * from [PermissionManagertblReplaceUserAccountsList] where 1=2") Then
                     For lngIndex = 0 To objListView.Items.Count - 1
                         objList.AddNew()
-                        If NtfsSecurityReports.ReportHelpers.ISEmpty(Trim(strTaskName)) = False Then objList("TaskName").Value = strTaskName
+                        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(strTaskName)) = False Then objList("TaskName").Value = strTaskName
                         objList("ServerName").Value = strHostName
                         objList("Account Name").Value = objListView.Items(lngIndex).Text
                         objList("ReportID").Value = strReportID
@@ -113,7 +113,7 @@ Partial Public Class frmReplacePermissionsWizard
         Dim objList As Object = Nothing
         Dim strEntry As String = String.Empty
         Try
-            NtfsSecurityReports.ReportHelpers.ZapSQLTable("[PermissionManagertblReplaceAccountsList]", strDBName, "[TaskName] = " & NtfsSecurityReports.ReportHelpers.Quotes(strTaskName))
+            NtfsSecurityReports.ReportHelpers.ZapSQLTable("[PermissionManagertblReplaceAccountsList]", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             If NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(objDBConnection, strDBName) Then
                 If OpenRecordsetEx(objDBConnection, objList, "Select * from [PermissionManagertblReplaceAccountsList] where 1=2") Then
                     For lngIndex = 0 To objListView.Rows.Count - 1
@@ -121,8 +121,8 @@ Partial Public Class frmReplacePermissionsWizard
                         ' is skipped so the prompt is never saved as an account name.
                         If ((objListView.Rows(lngIndex).Cells(0).Value = "Click here to add user or group accounts")) Then Continue For
                         objList.AddNew()
-                        If NtfsSecurityReports.ReportHelpers.ISEmpty(Trim(strTaskName)) = False Then objList("TaskName").Value = strTaskName
-                        If NtfsSecurityReports.ReportHelpers.ISEmpty(strHostName) Then
+                        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(strTaskName)) = False Then objList("TaskName").Value = strTaskName
+                        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strHostName) Then
                             ' When no host name is passed in, it is read from the row's Tag.
                             strHostName = CStr(objListView.Rows(lngIndex).Tag)
                         End If
@@ -181,12 +181,12 @@ Partial Public Class frmReplacePermissionsWizard
                     ' 128 is the ADO adExecuteNoRecords option, so no recordset is built for the
                     ' delete. The delete is limited to this task and object type, so other object
                     ' types saved under the same task are kept.
-                    objDBConnection.Execute("Delete from [tblReplaceHostsListForObjectEnum] where [TaskName] = " & NtfsSecurityReports.ReportHelpers.Quotes(strTaskName) & " and [Enum Object Type] = " & NtfsSecurityReports.ReportHelpers.Quotes(strObjectName), , CShort(128))
+                    objDBConnection.Execute("Delete from [tblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectName), , CShort(128))
                     objList = CreateObject("ADODB.Recordset")
                     blnListUpdated = NtfsSecurityReports.ReportHelpers.OpenRecordSet(objList, "Select * from tblReplaceHostsListForObjectEnum where 1=2", objDBConnection, NtfsSecurityReports.ReportHelpers.CursorTypes.adOpenForwardOnly, NtfsSecurityReports.ReportHelpers.LockTypes.adLockOptimistic)
 
                 ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseOptions.MSSQL Then
-                    objDBConnection.Execute("Delete from [PermissionManagertblReplaceHostsListForObjectEnum] where [TaskName] = " & NtfsSecurityReports.ReportHelpers.Quotes(strTaskName) & " and [Enum Object Type] = " & NtfsSecurityReports.ReportHelpers.Quotes(strObjectName), , CShort(128))
+                    objDBConnection.Execute("Delete from [PermissionManagertblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectName), , CShort(128))
                     blnListUpdated = OpenRecordsetEx(objDBConnection, objList, "Select * from [PermissionManagertblReplaceHostsListForObjectEnum] where 1=2")
 
                 End If
@@ -264,14 +264,14 @@ Partial Public Class frmReplacePermissionsWizard
 
             If ADConnectionManager.BackEndDatabase = BackEndDatabaseOptions.MSACCESS Then
 
-                objDBConnection.Execute("Delete from [tblReplaceHostsListForObjectEnum] where [TaskName] = " & NtfsSecurityReports.ReportHelpers.Quotes(strReportName) & " and [Enum Object Type] = " & NtfsSecurityReports.ReportHelpers.Quotes(strObjectName), , CShort(128))
+                objDBConnection.Execute("Delete from [tblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectName), , CShort(128))
 
                 objList = CreateObject("ADODB.Recordset")
                 blnListUpdated = NtfsSecurityReports.ReportHelpers.OpenRecordSet(objList, "Select * from tblReplaceHostsListForObjectEnum where 1=2", objDBConnection, NtfsSecurityReports.ReportHelpers.CursorTypes.adOpenForwardOnly, NtfsSecurityReports.ReportHelpers.LockTypes.adLockOptimistic)
 
             ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseOptions.MSSQL Then
 
-                objDBConnection.Execute("Delete from [PermissionManagertblReplaceHostsListForObjectEnum] where [TaskName] = " & NtfsSecurityReports.ReportHelpers.Quotes(strReportName) & " and [Enum Object Type] = " & NtfsSecurityReports.ReportHelpers.Quotes(strObjectName), , CShort(128))
+                objDBConnection.Execute("Delete from [PermissionManagertblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectName), , CShort(128))
                 blnListUpdated = OpenRecordsetEx(objDBConnection, objList, "Select * from [PermissionManagertblReplaceHostsListForObjectEnum] where 1=2")
 
             End If
@@ -327,7 +327,7 @@ Partial Public Class frmReplacePermissionsWizard
 
         ' The Access database is cleared with DeleteTableRows, where the SQL Server saves use
         ' ZapSQLTable. This delete also runs before the connection is opened.
-        NtfsSecurityReports.ReportHelpers.DeleteTableRows("tblAccountsList", strDBName, "[TaskName] = " & NtfsSecurityReports.ReportHelpers.Quotes(strTaskName))
+        NtfsSecurityReports.ReportHelpers.DeleteTableRows("tblAccountsList", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
         objDBConnection = CreateObject("ADODB.Connection")
 
@@ -340,7 +340,7 @@ Partial Public Class frmReplacePermissionsWizard
                 Dim strHostName As String
                 For lngIndex = 0 To objListView.Items.Count - 1
                     objList.AddNew()
-                    If NtfsSecurityReports.ReportHelpers.ISEmpty(Trim(strTaskName)) = False Then objList("TaskName").Value = strTaskName
+                    If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(strTaskName)) = False Then objList("TaskName").Value = strTaskName
 
                     strHostName = String.Empty
                     ' The host name comes from the Tag of the second column, not from its text.

@@ -335,7 +335,7 @@ Err_Handler:
         If Not ISEmpty(strDBFullPath) And Not ISEmpty(strReportID) Then
             ' On Access the existing row is deleted, and an ADODB connection is created here and
             ' then opened. On SQL, OpenDBConnectionEx supplies the connection object itself.
-            If ADConnectionManager.BackEndDatabase = DatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 DeleteTableRows("[tblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & Quotes(strTaskName))
                 objCon = CreateObject("ADODB.Connection")
                 retVal = OpenConnection(objCon, strDBFullPath)
@@ -346,7 +346,7 @@ Err_Handler:
             ' If the connection failed to open, no recordset is attempted and the cleanup below
             ' still runs.
             If retVal = True Then
-                If ADConnectionManager.BackEndDatabase = DatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRec = CreateObject("ADODB.Recordset")
                     ' Forward-only cursor with optimistic locking, enough to append one row.
                     retValRS = OpenRecordSet(objRec, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE 1=2", objCon, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
@@ -371,14 +371,14 @@ Err_Handler:
 
                     objRec.Update()
 
-                    If ADConnectionManager.BackEndDatabase = DatabaseType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(objRec, True)
                     Else
                         CloseRecordsetEx(objRec)
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = DatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(objCon)
                 Else
                     CloseDBConnectionEx(objCon)
@@ -389,7 +389,7 @@ Err_Handler:
 ' again.
 Exit_Handler:
         If Not objRec Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = DatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(objRec, True)
             Else
                 CloseRecordsetEx(objRec)
@@ -397,7 +397,7 @@ Exit_Handler:
 
         End If
         If Not objCon Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = DatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objCon)
             Else
                 CloseDBConnectionEx(objCon)

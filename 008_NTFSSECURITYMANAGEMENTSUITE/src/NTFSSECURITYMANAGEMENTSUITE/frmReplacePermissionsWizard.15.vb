@@ -24,7 +24,7 @@ Partial Public Class frmReplacePermissionsWizard
         ' Existing rows for this task are deleted before the insert, so saving again replaces the
         ' list instead of duplicating it. An empty list view still deletes, and leaves the task
         ' with no rows.
-        Call ReportHelpers.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+        Call ReportHelpers.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
         If ReportHelpers.OpenDBConnectionEx(objConnection, strDBName) Then
             ' The 1=2 filter opens an empty recordset that has the table's columns. It is used
@@ -37,7 +37,7 @@ Partial Public Class frmReplacePermissionsWizard
                     Call objRecordSet.AddNew()
 
                     ' A blank or space-only task name leaves the TaskName column at its default.
-                    If Not ReportHelpers.ISEmpty(Trim(strTaskName)) Then
+                    If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(strTaskName)) Then
                         objRecordSet("TaskName").Value = strTaskName
                     End If
 
@@ -89,13 +89,13 @@ Partial Public Class frmReplacePermissionsWizard
         ' Back end 0 uses tblAccountsList and creates its own ADODB objects. Any other value uses
         ' the PowerSearch-prefixed table through the Ex helpers.
         If ADConnectionManager.BackEndDatabase = 0 Then
-            Call ReportHelpers.DeleteTableRows("tblAccountsList", CStr(strDBName), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+            Call ReportHelpers.DeleteTableRows("tblAccountsList", CStr(strDBName), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
             objConnection = CreateObject("ADODB.Connection")
 
             bOpenConnection = ReportHelpers.OpenConnection(objConnection, strDBName)
         Else
-            Call ReportHelpers.ZapSQLTable("[PowerSearchtblAccountsList]", CStr(strDBName), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+            Call ReportHelpers.ZapSQLTable("[PowerSearchtblAccountsList]", CStr(strDBName), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
             bOpenConnection = ReportHelpers.OpenDBConnectionEx(objConnection, CStr(strDBName))
         End If
@@ -113,7 +113,7 @@ Partial Public Class frmReplacePermissionsWizard
                 For intCtr = 0 To System.Convert.ToInt16(objListView.Items.Count - 1)
                     Call objRecordSet.AddNew()
 
-                    If Not (ReportHelpers.ISEmpty(Trim(strTaskName))) Then
+                    If Not (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(strTaskName))) Then
                         objRecordSet("TaskName").Value = strTaskName
                     End If
 
@@ -183,12 +183,12 @@ Partial Public Class frmReplacePermissionsWizard
                     ' 128 is the ADODB adExecuteNoRecords option. The delete is limited to this
                     ' task and object type, so rows for other object types of the same task are
                     ' kept.
-                    objConnection.Execute("Delete from [tblReplaceHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strTaskName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strEnumObjectType), , 128S)
+                    objConnection.Execute("Delete from [tblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjectType), , 128S)
 
                     objRecordSet = CreateObject("ADODB.Recordset")
                     bOpenRecordset = ReportHelpers.OpenRecordSet(objRecordSet, "Select * from tblReplaceHostsListForObjectEnum where 1=2", objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 Else
-                    objConnection.Execute("Delete from [PermissionManagertblReplaceHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strTaskName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strEnumObjectType), , 128S)
+                    objConnection.Execute("Delete from [PermissionManagertblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjectType), , 128S)
                     bOpenRecordset = mGlob.OpenRecordsetEx(objConnection, objRecordSet, "Select * from [PermissionManagertblReplaceHostsListForObjectEnum] where 1=2")
                 End If
 
@@ -244,12 +244,12 @@ Partial Public Class frmReplacePermissionsWizard
                 strTaskName = strReportName
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    objConnection.Execute("Delete from [tblReplaceHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strReportName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strEnumHostType), , 128S)
+                    objConnection.Execute("Delete from [tblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumHostType), , 128S)
 
                     objRecordSet = CreateObject("ADODB.Recordset")
                     bOpenRecordset = ReportHelpers.OpenRecordSet(objRecordSet, "Select * from tblReplaceHostsListForObjectEnum where 1=2", objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                    objConnection.Execute("Delete from [PermissionManagertblReplaceHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strReportName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strEnumHostType), , 128S)
+                    objConnection.Execute("Delete from [PermissionManagertblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumHostType), , 128S)
                     bOpenRecordset = mGlob.OpenRecordsetEx(objConnection, objRecordSet, "Select * from [PermissionManagertblReplaceHostsListForObjectEnum] where 1=2")
                 End If
 
@@ -303,7 +303,7 @@ Partial Public Class frmReplacePermissionsWizard
         Dim varServer As Object
         Dim strComputer As String = String.Empty
         Dim strErrDescription As String
-        If Not (ReportHelpers.ISEmpty(strFilePathName)) Then
+        If Not (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilePathName)) Then
             Cursor.Current = Cursors.WaitCursor
             ' FreeFile returns a handle number of 1 or more. CloseFile uses 0 to tell that no file
             ' was opened.
@@ -334,13 +334,13 @@ Partial Public Class frmReplacePermissionsWizard
 
                         If mGlob.GB_FullVersion = False Then
 
-                            If (ReportHelpers.GetComputerNameFromUncPath(strPath, strComputer)) Then
+                            If (NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strPath, strComputer)) Then
                                 ' col holds only computers whose domain lookup failed. After one
                                 ' failure, later paths on that computer are skipped without asking
                                 ' again.
                                 If Not col.Contains(strComputer) Then
-                                    If ReportHelpers.GetComputerDomainName(strComputer, Nothing, Nothing, True, Me.Handle.ToInt32(), strActualDomainName, strHostDomainName, varServer) Then
-                                        If ReportHelpers.ISEmpty(strActualDomainName) Then
+                                    If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strComputer, Nothing, Nothing, True, Me.Handle.ToInt32(), strActualDomainName, strHostDomainName, varServer) Then
+                                        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strActualDomainName) Then
                                             MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
                                             ' Exit For abandons the rest of the current field.
                                             ' Reading continues with the next field.
@@ -363,10 +363,10 @@ Partial Public Class frmReplacePermissionsWizard
                             End If
                         End If
 
-                        If (ReportHelpers.GetComputerNameFromUncPath(strPath, strComputer)) Then
+                        If (NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strPath, strComputer)) Then
                             If Not col.Contains(strComputer) Then
-                                If ReportHelpers.GetComputerDomainName(strComputer, Nothing, Nothing, True, Me.Handle.ToInt32(), strActualDomainName, strHostDomainName, varServer) Then
-                                    If ReportHelpers.ISEmpty(strActualDomainName) Then
+                                If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strComputer, Nothing, Nothing, True, Me.Handle.ToInt32(), strActualDomainName, strHostDomainName, varServer) Then
+                                    If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strActualDomainName) Then
                                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
                                         Exit For
                                     End If
@@ -386,7 +386,7 @@ Partial Public Class frmReplacePermissionsWizard
 
                         ' Paths on a computer whose lookup failed are never added.
                         If Not col.Contains(strComputer) Then
-                            If ((Not ReportHelpers.ISEmpty(strActualDomainName)) And (Not ReportHelpers.ISEmpty(strHostDomainName))) Then
+                            If ((Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strActualDomainName)) And (Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strHostDomainName))) Then
                                 strTemp = String.Empty
                                 ' strTemp is reused here, which does not affect the running For
                                 ' Each because Split was already evaluated. For example, domains

@@ -94,10 +94,10 @@ Partial Public Class frmReplacePermissionsWizard
         If blnResult Then
             If ADConnectionManager.BackEndDatabase = 0 Then
                 rstSharedfolders = VB.CreateObject("ADODB.Recordset")
-                strSql = "Select * from [tblReplaceSharedFoldersList] where [TaskName] = " & ReportHelpers.Quotes(strTask)
+                strSql = "Select * from [tblReplaceSharedFoldersList] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTask)
                 blnResult = ReportHelpers.OpenRecordSet(rstSharedfolders, strSql, conRatk, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                strSql = "Select * from [" & varTableRes & "tblReplaceSharedFoldersList] where [TaskName] = " & ReportHelpers.Quotes(strTask)
+                strSql = "Select * from [" & varTableRes & "tblReplaceSharedFoldersList] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTask)
                 blnResult = mGlob.OpenRecordsetEx(conRatk, rstSharedfolders, strSql)
             End If
             If blnResult Then
@@ -173,9 +173,9 @@ Partial Public Class frmReplacePermissionsWizard
                 ' 3 is adUseClient. A client cursor reports a real RecordCount, which the ReDim
                 ' below depends on. A forward-only server cursor can report -1.
                 rstHostList.CursorLocation = 3
-                blnResult = ReportHelpers.OpenRecordSet(rstHostList, "Select * from [tblReplaceHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strTaskID) & " And [Enum Object Type] = " & ReportHelpers.Quotes("Reports-Enumeration-Shares"), conRatk, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
+                blnResult = ReportHelpers.OpenRecordSet(rstHostList, "Select * from [tblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskID) & " And [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("Reports-Enumeration-Shares"), conRatk, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                blnResult = mGlob.OpenRecordsetExWithLocation(conRatk, rstHostList, "Select * from [" & varTableRes & "tblReplaceHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strTaskID) & " And [Enum Object Type] = " & ReportHelpers.Quotes("Reports-Enumeration-Shares"), mGlob.CursorLocationEnum.adUseClient)
+                blnResult = mGlob.OpenRecordsetExWithLocation(conRatk, rstHostList, "Select * from [" & varTableRes & "tblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskID) & " And [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("Reports-Enumeration-Shares"), mGlob.CursorLocationEnum.adUseClient)
             End If
             If blnResult = True Then
                 blnEOF = rstHostList.eof
@@ -325,7 +325,7 @@ Partial Public Class frmReplacePermissionsWizard
                 AccountsGrid.Rows.Add(LCase(strUserAccountName))
                 FilterTextBox.Text = String.Empty
             Else
-                MessageBox.Show(ReportHelpers.Quotes(strUserAccountName) & " already exists in the list.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show(NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strUserAccountName) & " already exists in the list.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
         Else
             MessageBox.Show("Enter a valid account name in Domain Name\Account Name format.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)

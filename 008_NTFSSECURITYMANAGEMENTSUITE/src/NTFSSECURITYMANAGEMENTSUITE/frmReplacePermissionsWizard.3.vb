@@ -185,23 +185,23 @@ Partial Public Class frmReplacePermissionsWizard
 
         ' With neither back end selected, bOpenSuccess stays False and ComputerList is left
         ' unchanged.
-        If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             mConnection = CreateObject("ADODB.Connection")
             bOpenSuccess = ReportHelpers.OpenConnection(mConnection, GObj_DataHandler.DbName("Power Search"))
 
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             bOpenSuccess = ReportHelpers.OpenDBConnectionEx(mConnection, GObj_DataHandler.SingleSQLDbName("Power Search"))
             sColumnDBName = GObj_DataHandler.GetTableResName("Power Search")
         End If
 
         If bOpenSuccess = True Then
-            If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mRecordset = CreateObject("ADODB.Recordset")
-                bCheckEmpty = ReportHelpers.OpenRecordSet(mRecordset, "Select * from tblHostsListForObjectEnum where [TaskName] = " & ReportHelpers.Quotes(ProfileName), mConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SQLServer Then
+                bCheckEmpty = ReportHelpers.OpenRecordSet(mRecordset, "Select * from tblHostsListForObjectEnum where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ProfileName), mConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' On SQL Server the table name carries the prefix from GetTableResName. The Access
                 ' query uses the bare name.
-                bCheckEmpty = mGlob.OpenRecordsetEx(mConnection, mRecordset, "Select * from [" & sColumnDBName & "tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(ProfileName))
+                bCheckEmpty = mGlob.OpenRecordsetEx(mConnection, mRecordset, "Select * from [" & sColumnDBName & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ProfileName))
             End If
             ' The recordset is closed only when it opened with data. The connection is closed
             ' whenever it opened.
@@ -209,7 +209,7 @@ Partial Public Class frmReplacePermissionsWizard
                 Dim ComputerName As String = String.Empty
                 Do While Not mRecordset.eof
                     ComputerName = mRecordset("Host Name").value
-                    If ReportHelpers.ISEmpty(ComputerName) = False Then
+                    If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(ComputerName) = False Then
                         ' Hosts are appended to the caller's list without clearing it. Empty names
                         ' are skipped, and List.Contains compares with case, so "HOST" and "host"
                         ' are both kept.
@@ -219,13 +219,13 @@ Partial Public Class frmReplacePermissionsWizard
                     End If
                     mRecordset.MoveNext()
                 Loop
-                If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(mRecordset, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(mRecordset)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(mConnection)
             Else
                 ReportHelpers.CloseDBConnectionEx(mConnection)
@@ -241,7 +241,7 @@ Partial Public Class frmReplacePermissionsWizard
         Dim nReportName As String = Mid(HostName, InStr(HostName, "-") + 1)
 
         If Destlist.Count > 0 Then
-            If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 sColumnDBName = String.Empty
             End If
             For Each destComputer As String In Destlist
@@ -252,7 +252,7 @@ Partial Public Class frmReplacePermissionsWizard
                 Else
                     sHostName = Mid(destComputer, 2)
                 End If
-                sSQL = "Select * from [" & sColumnDBName & "tblStatus]where [Src] = " & ReportHelpers.Quotes("\\" & sHostName) & "  And [ReportName] = " & ReportHelpers.Quotes(nReportName)
+                sSQL = "Select * from [" & sColumnDBName & "tblStatus]where [Src] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & sHostName) & "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(nReportName)
                 bCheckEmpty = ReportHelpers.HasData(sSQL, Reportname)
                 ' Returns True as soon as one host lacks a status row. An empty Destlist returns
                 ' False.
@@ -301,9 +301,9 @@ Partial Public Class frmReplacePermissionsWizard
             Next
             ' The enumerator database is checked for the active back end before folders are
             ' collected.
-            If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
             obj.CollectFolderWithDictionary(m_CredList, False)
@@ -475,22 +475,22 @@ Partial Public Class frmReplacePermissionsWizard
 
         Dim sColumnDBName As String = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Connection = CreateObject("ADODB.Connection")
             bOpenSuccess = ReportHelpers.OpenConnection(Connection, GObj_DataHandler.DbName("Power Search"))
 
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             bOpenSuccess = ReportHelpers.OpenDBConnectionEx(Connection, GObj_DataHandler.SingleSQLDbName("Power Search"))
             sColumnDBName = GObj_DataHandler.GetTableResName("Power Search")
         End If
 
 
         If bOpenSuccess = True Then
-            If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 RecordSet1 = CreateObject("ADODB.Recordset")
-                bCheckEmpty = ReportHelpers.OpenRecordSet(RecordSet1, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(ProfileName) & " And [Enum Object Type] = " & ReportHelpers.Quotes(EnumerationType), Connection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SQLServer Then
-                bCheckEmpty = mGlob.OpenRecordsetEx(Connection, RecordSet1, "Select * from [" & sColumnDBName & "tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(ProfileName) & " And [Enum Object Type] = " & ReportHelpers.Quotes(EnumerationType))
+                bCheckEmpty = ReportHelpers.OpenRecordSet(RecordSet1, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ProfileName) & " And [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(EnumerationType), Connection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+                bCheckEmpty = mGlob.OpenRecordsetEx(Connection, RecordSet1, "Select * from [" & sColumnDBName & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ProfileName) & " And [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(EnumerationType))
             End If
 
 
@@ -503,7 +503,7 @@ Partial Public Class frmReplacePermissionsWizard
                     End If
                     ' A host counts as reported only if tblStatus has a row with Src "\\host" and
                     ' the derived report name.
-                    Dim sSQL As String = "Select * from [" & sColumnDBName & "tblStatus] where [Src] = " & ReportHelpers.Quotes("\\" & strhostname) & "  And [ReportName] = " & ReportHelpers.Quotes(nReportName)
+                    Dim sSQL As String = "Select * from [" & sColumnDBName & "tblStatus] where [Src] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strhostname) & "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(nReportName)
                     bCheckEmpty = ReportHelpers.HasData(sSQL, Reportname)
                     ' Stops at the first host without a status row and returns True. The remaining
                     ' hosts are not checked.
@@ -514,13 +514,13 @@ Partial Public Class frmReplacePermissionsWizard
                         RecordSet1.MoveNext()
                     End If
                 Loop
-                If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(RecordSet1, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(RecordSet1)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(Connection)
             Else
                 ReportHelpers.CloseDBConnectionEx(Connection)
@@ -537,7 +537,7 @@ Partial Public Class frmReplacePermissionsWizard
         Try
             bResult = False
             'changes done at 05 May 2010
-            If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 sColumnDBName = String.Empty
             End If
 
@@ -549,7 +549,7 @@ Partial Public Class frmReplacePermissionsWizard
             If Destlist.Count > 0 Then
                 For Each destcomputer As String In Destlist
                     If Not String.IsNullOrEmpty(destcomputer) Then
-                        Dim sSQL As String = "Select * from [" & sColumnDBName & "tblStatus] where [Src] = " & ReportHelpers.Quotes("\\" & destcomputer) & "  And [ReportName] = " & ReportHelpers.Quotes(nReportName)
+                        Dim sSQL As String = "Select * from [" & sColumnDBName & "tblStatus] where [Src] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & destcomputer) & "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(nReportName)
                         If ReportHelpers.HasData(sSQL, Reportname) = False Then
                             'Status Is invalid
                             bResult = True
@@ -592,9 +592,9 @@ Partial Public Class frmReplacePermissionsWizard
                 arr(KeyPos) = NameOnly
                 KeyPos = KeyPos + 1
             Next
-            If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
@@ -620,7 +620,7 @@ Partial Public Class frmReplacePermissionsWizard
         ' Each selected type adds a quoted value and a comma, and the trailing comma is cut. For
         ' example, User and Global give "'User','Global Group'". With nothing selected the string
         ' stays empty.
-        If ReportHelpers.ISEmpty(sAccountType) = False Then
+        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(sAccountType) = False Then
             sAccountType = Strings.Left(sAccountType, Len(sAccountType) - 1)
         End If
         PlaceholderStep()

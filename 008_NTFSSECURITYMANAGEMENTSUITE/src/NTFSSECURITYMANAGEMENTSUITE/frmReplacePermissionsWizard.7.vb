@@ -255,12 +255,12 @@ Partial Public Class frmReplacePermissionsWizard
         ' strSQL stays empty, neither branch below runs, and nothing is loaded.
         If ADConnectionManager.BackEndDatabase = mVariables.BackEndType.SQLServer Then
             ' Server names are stored with a UNC prefix, so "FS01" is matched as "\\FS01".
-            strSQL = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where " & "[ServerName] = " & ReportHelpers.Quotes("\\" & strServerName)
+            strSQL = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where " & "[ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
         ElseIf ADConnectionManager.BackEndDatabase = mVariables.BackEndType.SingleSQLServer Then
 
             ' The single-server layout uses a three-part name, database.dbo.table, to reach the
             ' enumeration tables.
-            strSQL = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblDCAllAccounts]" & " where " & "[ServerName] = " & ReportHelpers.Quotes("\\" & strServerName)
+            strSQL = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblDCAllAccounts]" & " where " & "[ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
         End If
 
         If ADConnectionManager.BackEndDatabase = mVariables.BackEndType.SQLServer Then
@@ -325,9 +325,9 @@ Partial Public Class frmReplacePermissionsWizard
         Conn = Nothing
         RS = Nothing
         If ADConnectionManager.BackEndDatabase = mVariables.BackEndType.SQLServer Then
-            strSQL = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] " & "where [ServerName]= " & ReportHelpers.Quotes("\\" & ServerName)
+            strSQL = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] " & "where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
         ElseIf ADConnectionManager.BackEndDatabase = mVariables.BackEndType.SingleSQLServer Then
-            strSQL = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts]" & " where " & "[ServerName]= " & ReportHelpers.Quotes("\\" & ServerName)
+            strSQL = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts]" & " where " & "[ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
         End If
 
 
@@ -484,9 +484,9 @@ Partial Public Class frmReplacePermissionsWizard
         ' Outside the full version, a folder is accepted only when its server's domain can be
         ' found. Any lookup failure stops the add with a message.
         If GB_FullVersion = False Then
-            If ReportHelpers.GetComputerNameFromUncPath(strFolderNamePath, pServerName) Then
-                If ReportHelpers.GetComputerDomainName(pServerName, Nothing, Nothing, True, Me.Handle.ToInt32, strDomainNetbiosName, strComputerName, objListItem) Then
-                    If ReportHelpers.ISEmpty(strDomainNetbiosName) = True Then
+            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strFolderNamePath, pServerName) Then
+                If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(pServerName, Nothing, Nothing, True, Me.Handle.ToInt32, strDomainNetbiosName, strComputerName, objListItem) Then
+                    If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomainNetbiosName) = True Then
                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, GStr_MsgCap)
                         Exit Sub
                     End If
@@ -509,10 +509,10 @@ Partial Public Class frmReplacePermissionsWizard
         ' The lookup runs again for every version, and its results are not checked. If the domain
         ' or computer comes back empty, the folder is still added, just without a server account
         ' name.
-        ReportHelpers.GetComputerNameFromUncPath(strFolderNamePath, pServerName)
-        ReportHelpers.GetComputerDomainName(pServerName, Nothing, Nothing, True, Me.Handle.ToInt32, strDomainNetbiosName, strComputerName, objListItem)
+        NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strFolderNamePath, pServerName)
+        NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(pServerName, Nothing, Nothing, True, Me.Handle.ToInt32, strDomainNetbiosName, strComputerName, objListItem)
 
-        If Not (ReportHelpers.ISEmpty(strDomainNetbiosName)) And Not (ReportHelpers.ISEmpty(strComputerName)) Then
+        If Not (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomainNetbiosName)) And Not (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strComputerName)) Then
             Dim strServerAccountName As String
             strServerAccountName = String.Empty
             ' For domain CORP and computer FS01 this gives "DCORP\FS01".

@@ -118,7 +118,7 @@ Partial Public Class frmReplacePermissionsWizard
             If .ShowDialog = Windows.Forms.DialogResult.OK Then
                 _importFilePath = MainForm.dlgOpenFile.FileName
                 ' An empty file name starts no import.
-                If Not ReportHelpers.ISEmpty(_importFilePath) Then
+                If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(_importFilePath) Then
                     mobjProcessingDialog = New ProgressDialogController
                     mobjProcessingDialog.DialogCaption = "Importing..."
                     mobjProcessingDialog.DataCollectorObject = Me
@@ -279,12 +279,12 @@ ExceptionHandler:
                         ' share is not carried over.
                         strShareComputerDomainName = String.Empty
                         strDomainServerName = String.Empty
-                        If Not mGlob.GB_FullVersion AndAlso ReportHelpers.GetComputerNameFromUncPath(strShareName, strShareComputerName) AndAlso Not arrArrayList.Contains(strShareComputerName) Then
-                            If ReportHelpers.GetComputerDomainName(strShareComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), strShareComputerDomainName, strDomainServerName, colADSearchResult) Then
+                        If Not mGlob.GB_FullVersion AndAlso NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strShareName, strShareComputerName) AndAlso Not arrArrayList.Contains(strShareComputerName) Then
+                            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strShareComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), strShareComputerDomainName, strDomainServerName, colADSearchResult) Then
                                 ' A lookup that succeeds with an empty domain still skips the
                                 ' entry. The computer is not added to arrArrayList, so its next
                                 ' share is looked up and reported again.
-                                If ReportHelpers.ISEmpty(strShareComputerDomainName) Then
+                                If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strShareComputerDomainName) Then
                                     MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
                                     SourceComboBox.Text = "--Select a Profile--"
                                     Continue For
@@ -311,9 +311,9 @@ ExceptionHandler:
                         End If
                         ' This lookup runs in every edition, in addition to the one above for
                         ' editions where GB_FullVersion is False.
-                        If ReportHelpers.GetComputerNameFromUncPath(strShareName, strShareComputerName) AndAlso Not arrArrayList.Contains(strShareComputerName) Then
-                            If ReportHelpers.GetComputerDomainName(strShareComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), strShareComputerDomainName, strDomainServerName, colADSearchResult) Then
-                                If ReportHelpers.ISEmpty(strShareComputerDomainName) Then
+                        If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strShareName, strShareComputerName) AndAlso Not arrArrayList.Contains(strShareComputerName) Then
+                            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strShareComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), strShareComputerDomainName, strDomainServerName, colADSearchResult) Then
+                                If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strShareComputerDomainName) Then
                                     MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
                                     SourceComboBox.Text = "--Select a Profile--"
                                     Continue For

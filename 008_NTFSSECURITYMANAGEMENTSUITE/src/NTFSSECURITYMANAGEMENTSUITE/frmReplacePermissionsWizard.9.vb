@@ -75,7 +75,7 @@ Partial Public Class frmReplacePermissionsWizard
                                     ' Rows written by earlier passes of this loop stay, and
                                     ' folders, permissions, options and the report are not saved.
                                     If ReportHelpers.GetScanProfileType(strProfileName, sngProfileType) = False Then
-                                        MsgBox("Unable to retrive profile type for " & ReportHelpers.Quotes(strProfileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap)
+                                        MsgBox("Unable to retrive profile type for " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strProfileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap)
                                         Exit Sub
                                     End If
 
@@ -117,10 +117,10 @@ Partial Public Class frmReplacePermissionsWizard
                                     SelectedUserEnumMode.TryGetValue(intSelectedEnumMode, strUserGroupNames)
                                     AddAccountProfileToDBUserEnumeration(strSearchName, "Reports-Enumeration-UserGroups", strUserGroupNames)
                                 End If
-                                If ADConnectionManager.BackEndDatabase = BackEnd.MSAccessDB Then
+                                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                     SaveUserAccountsListForScanProfileReplace(AccountListView, strSearchName, REPORT_ID, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
                                     SaveAccountsListForScanProfileReplace(AccountsGrid, strSearchName, REPORT_ID, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
-                                ElseIf ADConnectionManager.BackEndDatabase = BackEnd.SQLDB Then
+                                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                                     ' The SQL savers take a name built from mGlob.NTFS_AUDITOR,
                                     ' "-" and this machine's name, while the Access savers take
                                     ' the configured database name.
@@ -137,10 +137,10 @@ Partial Public Class frmReplacePermissionsWizard
                                     ' server names.
                                     AddServersForPermissionsReportsInDBInteractive(strServerNames, "Reports-Enumeration-UserGroups", strSearchName, 0, "")
                                     ValidateProfileAndStoreServers(strSearchName)
-                                    If ADConnectionManager.BackEndDatabase = BackEnd.MSAccessDB Then
+                                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                         SaveUserAccountsListForReplace(AccountListView, strSearchName, REPORT_ID, strServerNames, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
                                         SaveAccountsListForReplace(AccountsGrid, strSearchName, REPORT_ID, strServerNames, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
-                                    ElseIf ADConnectionManager.BackEndDatabase = BackEnd.SQLDB Then
+                                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                                         SaveUserAccountsListSQLforReplace(AccountListView, strSearchName, REPORT_ID, strServerNames, mGlob.NTFS_AUDITOR & "-" & My.Computer.Name)
                                         SaveAccountsListSQLforReplace(AccountsGrid, strSearchName, REPORT_ID, strServerNames, mGlob.NTFS_AUDITOR & "-" & My.Computer.Name)
                                     End If
@@ -150,10 +150,10 @@ Partial Public Class frmReplacePermissionsWizard
                     Else
                         ' With no enumeration mode selected, the account lists are saved with an
                         ' empty server list.
-                        If ADConnectionManager.BackEndDatabase = BackEnd.MSAccessDB Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             SaveUserAccountsListForReplace(AccountListView, strSearchName, REPORT_ID, "", StartupModule.GObj_DataHandler.DbName("Permission Manager"))
                             SaveAccountsListForReplace(AccountsGrid, strSearchName, REPORT_ID, "", StartupModule.GObj_DataHandler.DbName("Permission Manager"))
-                        ElseIf ADConnectionManager.BackEndDatabase = BackEnd.SQLDB Then
+                        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                             SaveUserAccountsListSQLforReplace(AccountListView, strSearchName, REPORT_ID, "", mGlob.NTFS_AUDITOR & "-" & My.Computer.Name)
                             SaveAccountsListSQLforReplace(AccountsGrid, strSearchName, REPORT_ID, "", mGlob.NTFS_AUDITOR & "-" & My.Computer.Name)
                         End If
@@ -161,7 +161,7 @@ Partial Public Class frmReplacePermissionsWizard
 
                     ' IIf evaluates both branches, so DbName and SingleSQLDbName are both called
                     ' whichever back end is active.
-                    SaveSharedFoldersForReplace(PermissionsGrid, REPORT_ID, strSearchName, _pathCollection, IIf(ADConnectionManager.BackEndDatabase = BackEnd.MSAccessDB, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"), Me.ApplyToAllCheckBox.CheckState = System.Windows.Forms.CheckState.Checked, IncludeSubfoldersCheckBox.CheckState = System.Windows.Forms.CheckState.Checked)
+                    SaveSharedFoldersForReplace(PermissionsGrid, REPORT_ID, strSearchName, _pathCollection, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"), Me.ApplyToAllCheckBox.CheckState = System.Windows.Forms.CheckState.Checked, IncludeSubfoldersCheckBox.CheckState = System.Windows.Forms.CheckState.Checked)
                     SaveSelectedAceList(strSearchName, GetSelectedAceType())
                     SaveSelectedApplyontoOption(strSearchName, GetSelectedApplyonto(), InheritCheckBox.CheckState = System.Windows.Forms.CheckState.Checked)
                     CollectSelectedPermissions()
@@ -189,14 +189,14 @@ Partial Public Class frmReplacePermissionsWizard
                     For Each strDomainName As String In SelectedDC.Keys
                         Dim strDCProfileName As String = String.Empty
                         SelectedDC.TryGetValue(strDomainName, strDCProfileName)
-                        ReportHelpers.SaveSelectedServerForAccountEnumerationforReplace(strSearchName, IIf(ADConnectionManager.BackEndDatabase = BackEnd.MSAccessDB, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"), strDomainName, strDCProfileName, DCOption, "", "")
+                        ReportHelpers.SaveSelectedServerForAccountEnumerationforReplace(strSearchName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"), strDomainName, strDCProfileName, DCOption, "", "")
                     Next
 
                     ' Workstation rows leave the domain and DC profile fields empty and pass the
                     ' computer name instead.
                     For Each strComputer As String In SelectedWk.Keys
                         Dim strWKProfileName As String = String.Empty
-                        ReportHelpers.SaveSelectedServerForAccountEnumerationforReplace(strSearchName, IIf(ADConnectionManager.BackEndDatabase = BackEnd.MSAccessDB, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"), "", "", DCOption, strComputer, strWKProfileName)
+                        ReportHelpers.SaveSelectedServerForAccountEnumerationforReplace(strSearchName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"), "", "", DCOption, strComputer, strWKProfileName)
                     Next
 
                     ' The server and host settings are taken from the task named in
@@ -236,9 +236,9 @@ Partial Public Class frmReplacePermissionsWizard
         Dim strExcludePath As String
 
         Try
-            If ADConnectionManager.BackEndDatabase = BackEnd.MSAccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 'Delete existing task
-                ReportHelpers.DeleteTableRows("tblReplaceSearchStringlist", StartupModule.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.DeleteTableRows("tblReplaceSearchStringlist", StartupModule.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
                 ' The Access path creates the late-bound ADODB connection here, and the SQL path
                 ' leaves creation to OpenDBConnectionEx.
@@ -246,14 +246,14 @@ Partial Public Class frmReplacePermissionsWizard
                 blnAdoCn = ReportHelpers.OpenConnection(adoCn, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
             Else
                 'Delete existing task
-                ReportHelpers.ZapSQLTable("[PermissionManagertblReplaceSearchStringlist]", StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.ZapSQLTable("[PermissionManagertblReplaceSearchStringlist]", StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
                 blnAdoCn = ReportHelpers.OpenDBConnectionEx(adoCn, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
 
 
             If blnAdoCn = True Then
-                If ADConnectionManager.BackEndDatabase = BackEnd.MSAccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     adoRs = CreateObject("ADODB.Recordset")
                     ' The condition 1=2 returns no rows, so the recordset is opened only to append
                     ' new rows.
@@ -291,7 +291,7 @@ Partial Public Class frmReplacePermissionsWizard
                         End If
                     Next
                     ' The recordset is closed before its connection.
-                    If ADConnectionManager.BackEndDatabase = BackEnd.MSAccessDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(adoRs, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(adoRs)
@@ -299,7 +299,7 @@ Partial Public Class frmReplacePermissionsWizard
                 End If
 
 
-                If ADConnectionManager.BackEndDatabase = BackEnd.MSAccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(adoCn)
                 Else
                     ReportHelpers.CloseDBConnectionEx(adoCn)
@@ -324,22 +324,22 @@ Partial Public Class frmReplacePermissionsWizard
         Dim strExcludedAcctname As String
 
         Try
-            If ADConnectionManager.BackEndDatabase = BackEnd.MSAccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 'Delete existing task
-                ReportHelpers.DeleteTableRows("tblReplaceEndSearchStrings", StartupModule.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.DeleteTableRows("tblReplaceEndSearchStrings", StartupModule.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
                 adoCn = CreateObject("ADODB.Connection")
                 blnAdoCn = ReportHelpers.OpenConnection(adoCn, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
             Else
                 'Delete existing task
-                ReportHelpers.ZapSQLTable("[PermissionManagertblReplaceEndSearchStrings]", StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+                ReportHelpers.ZapSQLTable("[PermissionManagertblReplaceEndSearchStrings]", StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
                 blnAdoCn = ReportHelpers.OpenDBConnectionEx(adoCn, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
 
 
             If blnAdoCn = True Then
-                If ADConnectionManager.BackEndDatabase = BackEnd.MSAccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     adoRs = CreateObject("ADODB.Recordset")
                     ' The condition 1=2 returns no rows, so the recordset is opened only to append
                     ' new rows.
@@ -362,7 +362,7 @@ Partial Public Class frmReplacePermissionsWizard
                         End If
                     Next
                     ' The recordset is closed before its connection.
-                    If ADConnectionManager.BackEndDatabase = BackEnd.MSAccessDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(adoRs, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(adoRs)
@@ -370,7 +370,7 @@ Partial Public Class frmReplacePermissionsWizard
                 End If
 
 
-                If ADConnectionManager.BackEndDatabase = BackEnd.MSAccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(adoCn)
                 Else
                     ReportHelpers.CloseDBConnectionEx(adoCn)

@@ -438,12 +438,12 @@ Err_Handler:
 
             ' The database name depends on the backend: Access uses DbName and any other backend
             ' uses SingleSQLDbName.
-            Me.SaveSharedFolders(PermissionGrid, ConfirmCheckBox.CheckState = CheckState.Checked, IncludeCheckBox.CheckState = CheckState.Checked, DatabaseHelper.REPORT_ID, strReportName, SelectedShares, IIf(ADConnectionManager.BackEndDatabase = Database.MSAccess, ReportDataContext.GObj_DataHandler.DbName("Permission Manager"), (ReportDataContext.GObj_DataHandler.SingleSQLDbName("Permission Manager"))), ReportDataContext.GObj_DataHandler.GetTableResName("Permission Manager"))
+            Me.SaveSharedFolders(PermissionGrid, ConfirmCheckBox.CheckState = CheckState.Checked, IncludeCheckBox.CheckState = CheckState.Checked, DatabaseHelper.REPORT_ID, strReportName, SelectedShares, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, ReportDataContext.GObj_DataHandler.DbName("Permission Manager"), (ReportDataContext.GObj_DataHandler.SingleSQLDbName("Permission Manager"))), ReportDataContext.GObj_DataHandler.GetTableResName("Permission Manager"))
 
             If ModeRadioButton.Checked = True Then
                 ' The policy details are stored only in specified-policy mode, and they read
                 ' ReportComboBox.SelectedItem, so a policy must be selected.
-                Me.SaveCentralPolicyDetails(ReportComboBox, DatabaseHelper.REPORT_ID, strReportName, ReportComboBox.SelectedItem.ToString(), IIf(ADConnectionManager.BackEndDatabase = Database.MSAccess, ReportDataContext.GObj_DataHandler.DbName("Permission Manager"), (ReportDataContext.GObj_DataHandler.SingleSQLDbName("Permission Manager"))), ReportDataContext.GObj_DataHandler.GetTableResName("Permission Manager"))
+                Me.SaveCentralPolicyDetails(ReportComboBox, DatabaseHelper.REPORT_ID, strReportName, ReportComboBox.SelectedItem.ToString(), IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, ReportDataContext.GObj_DataHandler.DbName("Permission Manager"), (ReportDataContext.GObj_DataHandler.SingleSQLDbName("Permission Manager"))), ReportDataContext.GObj_DataHandler.GetTableResName("Permission Manager"))
             End If
 
 

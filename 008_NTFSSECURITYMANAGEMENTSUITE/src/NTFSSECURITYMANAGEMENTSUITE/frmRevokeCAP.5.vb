@@ -34,12 +34,12 @@ Partial Public Class frmRevokeCAP
 
         ' Only these two back ends open a connection. Any other value leaves mBlnOK False, and
         ' nothing is loaded.
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.MSAccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             oConnection = CreateObject("ADODB.Connection")
             mBlnOK = ReportHelpers.OpenConnection(oConnection, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
 
-        ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.SQLDatabase Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             mBlnOK = ReportHelpers.OpenDBConnectionEx(oConnection, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             mstrTableResName = StartupModule.GObj_DataHandler.GetTableResName("Permission Manager")
@@ -47,16 +47,16 @@ Partial Public Class frmRevokeCAP
 
         If mBlnOK Then
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.MSAccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Rs = CreateObject("ADODB.Recordset")
                 ' The task name is passed through Quotes before being joined into the SQL text.
-                SQL = "Select * from [tblRevokeCAPOptions] where [TaskName] = " & ReportHelpers.Quotes(ReportName)
+                SQL = "Select * from [tblRevokeCAPOptions] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReportName)
                 mBlnOk1 = ReportHelpers.OpenRecordSet(Rs, SQL, oConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
 
-            ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.SQLDatabase Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' SQL Server table names carry the prefix from GetTableResName, while the Access
                 ' path uses the bare name. Both queries must name the same table.
-                SQL = "Select * from [" & mstrTableResName & "tblRevokeCAPOptions] where [TaskName] = " & ReportHelpers.Quotes(ReportName)
+                SQL = "Select * from [" & mstrTableResName & "tblRevokeCAPOptions] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReportName)
                 mBlnOk1 = OpenRecordsetEx(oConnection, Rs, SQL)
             End If
 
@@ -84,7 +84,7 @@ Partial Public Class frmRevokeCAP
 
                 ' The close helper must match the one used to open: CloseRecordset for Access,
                 ' CloseRecordsetEx for SQL Server.
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.MSAccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(Rs, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(Rs)
@@ -92,7 +92,7 @@ Partial Public Class frmRevokeCAP
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.MSAccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(oConnection)
             Else
                 ReportHelpers.CloseDBConnectionEx(oConnection)
@@ -146,23 +146,23 @@ Partial Public Class frmRevokeCAP
             _isEvaluationVersion = False
         End If
 
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.MSAccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             oConnection = CreateObject("ADODB.Connection")
             mBlnOk = ReportHelpers.OpenConnection(oConnection, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
 
-        ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.SQLDatabase Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             mBlnOk = ReportHelpers.OpenDBConnectionEx(oConnection, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             mstrTableResName = StartupModule.GObj_DataHandler.GetTableResName("Permission Manager")
         End If
 
         If mBlnOk Then
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.MSAccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Rs = CreateObject("ADODB.Recordset")
-                SQL = "Select * from [tblRevokeCAPSharedFoldersList] where [TaskName] = " & ReportHelpers.Quotes(strTaskName)
+                SQL = "Select * from [tblRevokeCAPSharedFoldersList] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName)
                 mBlnOk1 = ReportHelpers.OpenRecordSet(Rs, SQL, oConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
 
-            ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.SQLDatabase Then
-                SQL = "Select * from [" & mstrTableResName & "tblRevokeCAPSharedFoldersList] where [TaskName] = " & ReportHelpers.Quotes(strTaskName)
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+                SQL = "Select * from [" & mstrTableResName & "tblRevokeCAPSharedFoldersList] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName)
                 mBlnOk1 = OpenRecordsetEx(oConnection, Rs, SQL)
             End If
 
@@ -236,7 +236,7 @@ Partial Public Class frmRevokeCAP
                     Rs.MoveNext()
                 Loop
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.MSAccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(Rs, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(Rs)
@@ -244,7 +244,7 @@ Partial Public Class frmRevokeCAP
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.MSAccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(oConnection)
             Else
                 ReportHelpers.CloseDBConnectionEx(oConnection)

@@ -21,7 +21,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
             strText = ""
             '' Create a new list
             Dim objUNCList As List(Of String) = New List(Of String)()
-            If Not ReportHelpers.ISEmpty(strFilePathName) Then
+            If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilePathName) Then
                 Cursor.Current = Cursors.WaitCursor
                 intFileNumber = FreeFile()
                 FileOpen(intFileNumber, strFilePathName, OpenMode.Input)
@@ -57,14 +57,14 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                             Dim strErrorMessage As String
                             strErrorMessage = String.Empty
                             If Not NTFSSecurityManagementSuiteCommon.GB_FullVersion Then
-                                If ReportHelpers.GetComputerNameFromUncPath(strFolderPath, strComputer) Then
+                                If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strFolderPath, strComputer) Then
                                     ' objUNCList holds only computers whose domain lookup failed.
                                     ' Later paths on such a computer skip the lookup and are
                                     ' dropped at PathChecking, so each failing computer raises one
                                     ' message.
                                     If Not objUNCList.Contains(strComputer) Then
-                                        If ReportHelpers.GetComputerDomainName(strComputer, Nothing, Nothing, True, Me.Handle.ToInt32, strDomain, strUser, objSecure) Then
-                                            If ReportHelpers.ISEmpty(strDomain) Then
+                                        If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strComputer, Nothing, Nothing, True, Me.Handle.ToInt32, strDomain, strUser, objSecure) Then
+                                            If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomain) Then
                                                 MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, GStr_MsgCap)
                                                 GoTo NextFolder
                                             Else
@@ -89,10 +89,10 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
 ' Runs for every edition. For the non-full edition, a successful lookup above jumps here, and the
 ' same lookup is performed again.
 CheckLicense:
-                            If ReportHelpers.GetComputerNameFromUncPath(strFolderPath, strComputer) Then
+                            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strFolderPath, strComputer) Then
                                 If Not objUNCList.Contains(strComputer) Then
-                                    If ReportHelpers.GetComputerDomainName(strComputer, Nothing, Nothing, True, Me.Handle.ToInt32, strDomain, strUser, objSecure) Then
-                                        If ReportHelpers.ISEmpty(strDomain) Then
+                                    If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strComputer, Nothing, Nothing, True, Me.Handle.ToInt32, strDomain, strUser, objSecure) Then
+                                        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomain) Then
                                             MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, GStr_MsgCap)
                                             GoTo NextFolder
                                         Else
@@ -116,7 +116,7 @@ PathChecking:
                             If Not objUNCList.Contains(strComputer) Then
                                 ' The domain is stored on the row only when both domain and user
                                 ' were found; otherwise the row gets an empty domain.
-                                If Not (ReportHelpers.ISEmpty(strDomain)) And Not (ReportHelpers.ISEmpty(strUser)) Then
+                                If Not (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomain)) And Not (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strUser)) Then
                                     Dim strUserNameFull As String
                                     strUserNameFull = String.Empty
                                     strUserNameFull = "D" & strDomain & "\" & strUser

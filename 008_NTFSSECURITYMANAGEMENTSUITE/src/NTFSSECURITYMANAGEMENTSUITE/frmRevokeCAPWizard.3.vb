@@ -26,13 +26,13 @@ Partial Public Class frmRevokeCAP
         Try
             If ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_Access Then
                 'Establish Connection
-                ReportHelpers.DeleteTableRows("tblRevokeCAPSearchReports", GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & ReportHelpers.Quotes(TaskName))
+                ReportHelpers.DeleteTableRows("tblRevokeCAPSearchReports", GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(TaskName))
                 objConnection = CreateObject("ADODB.Connection")
                 getConn = ReportHelpers.OpenConnection(objConnection, GObj_DataHandler.DbName("Permission Manager"))
             Else
                 ' On SQL Server the table name is hard-coded with the "PermissionManager" prefix.
                 ' The other save routines receive this prefix as sResName.
-                ReportHelpers.ZapSQLTable("[PermissionManagertblRevokeCAPSearchReports]", GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & ReportHelpers.Quotes(TaskName))
+                ReportHelpers.ZapSQLTable("[PermissionManagertblRevokeCAPSearchReports]", GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(TaskName))
                 getConn = ReportHelpers.OpenDBConnectionEx(objConnection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
 
             End If
@@ -100,12 +100,12 @@ Partial Public Class frmRevokeCAP
             ' Existing rows for this task are deleted before the insert, so saving a task again
             ' replaces its policy list instead of adding to it. The delete runs before the
             ' connection below is opened.
-            ReportHelpers.DeleteTableRows("tblRevokeCentralPolicyDetails", DB, "[TaskName] = " & ReportHelpers.Quotes(ReportName))
+            ReportHelpers.DeleteTableRows("tblRevokeCentralPolicyDetails", DB, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReportName))
             getConnection = ReportHelpers.OpenConnection(objConnection, DB)
         ElseIf ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_SQL Then
             ' On SQL Server, table names are prefixed with sResName. The same prefix must be used
             ' in the delete, the insert and any query that reads the rows back.
-            ReportHelpers.ZapSQLTable("[" & sResName & "tblRevokeCentralPolicyDetails]", DB, "[TaskName] = " & ReportHelpers.Quotes(ReportName))
+            ReportHelpers.ZapSQLTable("[" & sResName & "tblRevokeCentralPolicyDetails]", DB, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReportName))
             getConnection = ReportHelpers.OpenDBConnectionEx(objConnection, DB)
         End If
 
@@ -163,10 +163,10 @@ Partial Public Class frmRevokeCAP
             objConnection = CreateObject("ADODB.Connection")
             ' Previous folder rows for this task are deleted first, so a re-save replaces the
             ' list.
-            ReportHelpers.DeleteTableRows("tblRevokeCAPSharedFoldersList", DB, "[TaskName] = " & ReportHelpers.Quotes(ReportName))
+            ReportHelpers.DeleteTableRows("tblRevokeCAPSharedFoldersList", DB, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReportName))
             getConnection = ReportHelpers.OpenConnection(objConnection, DB)
         ElseIf ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_SQL Then
-            ReportHelpers.ZapSQLTable("[" & sResName & "tblRevokeCAPSharedFoldersList]", DB, "[TaskName] = " & ReportHelpers.Quotes(ReportName))
+            ReportHelpers.ZapSQLTable("[" & sResName & "tblRevokeCAPSharedFoldersList]", DB, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReportName))
             getConnection = ReportHelpers.OpenDBConnectionEx(objConnection, DB)
         End If
 
@@ -237,11 +237,11 @@ Partial Public Class frmRevokeCAP
         Try
             If ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_Access Then
                 'Establish Connection
-                ReportHelpers.DeleteTableRows("tblRevokeCAPOptions", GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & ReportHelpers.Quotes(TaskName))
+                ReportHelpers.DeleteTableRows("tblRevokeCAPOptions", GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(TaskName))
                 objConnection = CreateObject("ADODB.Connection")
                 getConn = ReportHelpers.OpenConnection(objConnection, GObj_DataHandler.DbName("Permission Manager"))
             Else
-                ReportHelpers.ZapSQLTable("[PermissionManagertblRevokeCAPOptions]", GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & ReportHelpers.Quotes(TaskName))
+                ReportHelpers.ZapSQLTable("[PermissionManagertblRevokeCAPOptions]", GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(TaskName))
                 getConn = ReportHelpers.OpenDBConnectionEx(objConnection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
 
             End If
@@ -373,12 +373,12 @@ Partial Public Class frmRevokeCAP
                 objSelectedCAPRecordset = CreateObject("ADODB.Recordset")
                 ' The task name is inserted into the SQL text through Quotes, not passed as a
                 ' parameter.
-                strsql = "Select * from [tblRevokeCentralPolicyDetails] where [TaskName] = " & ReportHelpers.Quotes(ReportName)
+                strsql = "Select * from [tblRevokeCentralPolicyDetails] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReportName)
                 getResordset = ReportHelpers.OpenRecordSet(objSelectedCAPRecordset, strsql, objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
 
             ElseIf ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_SQL Then
 
-                strsql = "Select * from [" & sResName & "tblRevokeCentralPolicyDetails] where [TaskName] = " & ReportHelpers.Quotes(ReportName)
+                strsql = "Select * from [" & sResName & "tblRevokeCentralPolicyDetails] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReportName)
                 getResordset = OpenRecordsetEx(objConnection, objSelectedCAPRecordset, strsql)
 
             End If

@@ -302,11 +302,11 @@ Partial Public Class frmSVWizard
                     End If
                 Else
                     If ADConnectionManager.BackEndDatabase = 0 Then
-                        ReportHelpers.DeleteTableRows("tblAccountsList", GObj_DataHandler.DbName("Vulnerabilities"), "[ReportID] = " & ReportHelpers.Quotes(_selectedReport.ReportKey))
+                        ReportHelpers.DeleteTableRows("tblAccountsList", GObj_DataHandler.DbName("Vulnerabilities"), "[ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_selectedReport.ReportKey))
                     ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                         ' The SQL table name is the configured prefix plus "SVtblAccountsList", so
                         ' prefix "X_" gives [X_SVtblAccountsList].
-                        ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & "SVtblAccountsList]", ADConnectionManager.GetSQLDBName(), "[ReportID] = " & ReportHelpers.Quotes(_selectedReport.ReportKey))
+                        ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & "SVtblAccountsList]", ADConnectionManager.GetSQLDBName(), "[ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_selectedReport.ReportKey))
                     End If
                 End If
                 If ADConnectionManager.BackEndDatabase = 0 Then

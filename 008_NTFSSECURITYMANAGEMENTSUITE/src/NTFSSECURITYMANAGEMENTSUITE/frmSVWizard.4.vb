@@ -19,7 +19,7 @@ Partial Public Class frmSVWizard
 
         ' Existing rows for this report are deleted first, so saving replaces the report's folder
         ' set instead of appending to it.
-        Call ReportHelpers.DeleteTableRows("tblSharedFoldersList", stDbName, "[ReportID] = " & ReportHelpers.Quotes(stRptID))
+        Call ReportHelpers.DeleteTableRows("tblSharedFoldersList", stDbName, "[ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(stRptID))
         conn = CreateObject("ADODB.Connection")
         If ReportHelpers.OpenConnection(conn, stDbName) = True Then
             rs = CreateObject("ADODB.Recordset")
@@ -51,7 +51,7 @@ Partial Public Class frmSVWizard
 
                         ' A value that is not a UNC path is a whole server, so all of its shares
                         ' are enumerated.
-                        If ReportHelpers.GetComputerNameFromUncPath(DstGrid.Rows(ll).Cells(0).Value, strComputerName) = False Then
+                        If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(DstGrid.Rows(ll).Cells(0).Value, strComputerName) = False Then
                             strComputerName = DstGrid.Rows(ll).Cells(0).Value
                             IsEnumeratingAllShare = True
 
@@ -96,7 +96,7 @@ Partial Public Class frmSVWizard
 
         ' Same steps as the Access version, against the SQL table whose name carries the
         ' configured table prefix.
-        Call ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "SVtblSharedFoldersList]", stDbName, "[ReportID] = " & ReportHelpers.Quotes(stRptID))
+        Call ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "SVtblSharedFoldersList]", stDbName, "[ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(stRptID))
         If ReportHelpers.OpenDBConnectionEx(Dr, stDbName) = True Then
             If mGlob.OpenRecordsetEx(Dr, rs, "Select * from [" & ADConnectionManager.GetSQLTablesName & "SVtblSharedFoldersList] where 1=2") = True Then
                 For ll = 0 To DstGrid.Rows.Count - 1
@@ -117,7 +117,7 @@ Partial Public Class frmSVWizard
                     If Err.Number = 0 Then
                         rs.AddNew()
 
-                        If ReportHelpers.GetComputerNameFromUncPath(DstGrid.Rows(ll).Cells(0).Value, strComputerName) = False Then
+                        If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(DstGrid.Rows(ll).Cells(0).Value, strComputerName) = False Then
                             strComputerName = DstGrid.Rows(ll).Cells(0).Value
                             IsEnumeratingAllShare = True
 
@@ -207,26 +207,26 @@ PROC_ERR:
         Dim stHostName As String = String.Empty
         Dim stTableRes As String = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = DatabaseType.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             lobj_Db = CreateObject("ADODB.Connection")
             bo_DbOpen = ReportHelpers.OpenConnection(lobj_Db, StartupModule.GObj_DataHandler.DbName("Vulnerabilities"))
 
-        ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.MSSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             bo_DbOpen = ReportHelpers.OpenDBConnectionEx(lobj_Db, StartupModule.GObj_DataHandler.SingleSQLDbName("Vulnerabilities"))
             stTableRes = StartupModule.GObj_DataHandler.GetTableResName("Vulnerabilities")
         End If
 
 
         If bo_DbOpen Then
-            If ADConnectionManager.BackEndDatabase = DatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 lobj_Rs = CreateObject("ADODB.Recordset")
                 llng_Recs = ReportHelpers.OpenRecordSet(lobj_Rs, _
-                    "Select * from tblHostsListForObjectEnum where [Report Name] = " & ReportHelpers.Quotes(stReportName), lobj_Db, _
+                    "Select * from tblHostsListForObjectEnum where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(stReportName), lobj_Db, _
                   ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.MSSQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' The SQL table name joins the global prefix with the resource prefix for
                 ' "Vulnerabilities".
-                llng_Recs = mGlob.OpenRecordsetEx(lobj_Db, lobj_Rs, "Select * from [" & ADConnectionManager.GetSQLTablesName & stTableRes & "tblHostsListForObjectEnum] where [Report Name] = " & ReportHelpers.Quotes(stReportName))
+                llng_Recs = mGlob.OpenRecordsetEx(lobj_Db, lobj_Rs, "Select * from [" & ADConnectionManager.GetSQLTablesName & stTableRes & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(stReportName))
             End If
 
             ' Hosts are appended to the caller's list without clearing it. Empty names and
@@ -236,21 +236,21 @@ PROC_ERR:
                 While Not lobj_Rs.eof
                     stHostName = String.Empty
                     stHostName = lobj_Rs("Host Name").value
-                    If Not ReportHelpers.ISEmpty(stHostName) Then
+                    If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(stHostName) Then
                         If Not hosts.Contains(stHostName) Then
                             hosts.Add(stHostName)
                         End If
                     End If
                     lobj_Rs.MoveNext()
                 End While
-                If ADConnectionManager.BackEndDatabase = DatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(lobj_Rs, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(lobj_Rs)
                 End If
 
             End If
-            If ADConnectionManager.BackEndDatabase = DatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(lobj_Db)
             Else
                 ReportHelpers.CloseDBConnectionEx(lobj_Db)
@@ -277,9 +277,9 @@ PROC_ERR:
                     str = Mid(stHostName, 2)
                 End If
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    Qry = "Select * from [" & "tblStatus" & "] where [" & "Src" & "] = " & ReportHelpers.Quotes("\\" & str) & "  And [ReportName] = " & ReportHelpers.Quotes(stTablePrefix)
+                    Qry = "Select * from [" & "tblStatus" & "] where [" & "Src" & "] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & str) & "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(stTablePrefix)
                 Else
-                    Qry = "Select * from [" & ADConnectionManager.GetSQLTablesName & "BRtblStatus" & "] where [" & "Src" & "] = " & ReportHelpers.Quotes("\\" & str) & "  And [ReportName] = " & ReportHelpers.Quotes(stTablePrefix)
+                    Qry = "Select * from [" & ADConnectionManager.GetSQLTablesName & "BRtblStatus" & "] where [" & "Src" & "] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & str) & "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(stTablePrefix)
                 End If
 
 
@@ -343,7 +343,7 @@ PROC_ERR:
             ' collected.
             If ADConnectionManager.BackEndDatabase = 0 Then
                 StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.MSSQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
             folderEnumerator.CollectFolderWithDictionary(Lst_UserDomain, False)

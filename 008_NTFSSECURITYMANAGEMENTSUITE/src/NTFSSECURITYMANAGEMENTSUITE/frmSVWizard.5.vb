@@ -43,7 +43,7 @@ Partial Public Class frmSVWizard
                         ' backslash are used whole.
                         strServerPath = Mid(strServerPath, InStr(strServerPath, "\") + 1)
                     End If
-                    strSharePath = strSharePath & ReportHelpers.Quotes("\\" & strServerPath) & ","
+                    strSharePath = strSharePath & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerPath) & ","
                 Next
             End If
         End If
@@ -225,9 +225,9 @@ Partial Public Class frmSVWizard
         ' Outside the full version the domain must resolve before anything is added. Any failure
         ' shows a message and exits. The full version goes straight to the lookup below.
         If Not NTFSSecurityManagementSuiteCommon.mGlob.GB_FullVersion Then
-            If ReportHelpers.GetComputerNameFromUncPath(UNCPath, ServerNETBIOSName) Then
-                If ReportHelpers.GetComputerDomainName(ServerNETBIOSName, Nothing, Nothing, True, Me.Handle.ToInt32, strServerDomainName, NETBIOSDomainName, ObjInvalidUNCPaths) Then
-                    If Not ReportHelpers.ISEmpty(strServerDomainName) Then
+            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(UNCPath, ServerNETBIOSName) Then
+                If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(ServerNETBIOSName, Nothing, Nothing, True, Me.Handle.ToInt32, strServerDomainName, NETBIOSDomainName, ObjInvalidUNCPaths) Then
+                    If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strServerDomainName) Then
                         ' It will not perform any action here
                     Else
                         Call MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, GStr_MsgCap)
@@ -248,8 +248,8 @@ Partial Public Class frmSVWizard
                 ' If no computer name can be taken from the path, the path with its leading
                 ' backslashes trimmed is used as the server name, e.g. "\\srv" gives "srv".
                 ServerNETBIOSName = UNCPath.TrimStart("\"c)
-                If ReportHelpers.GetComputerDomainName(ServerNETBIOSName, Nothing, Nothing, True, Me.Handle.ToInt32, strServerDomainName, NETBIOSDomainName, ObjInvalidUNCPaths) Then
-                    If Not ReportHelpers.ISEmpty(strServerDomainName) Then
+                If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(ServerNETBIOSName, Nothing, Nothing, True, Me.Handle.ToInt32, strServerDomainName, NETBIOSDomainName, ObjInvalidUNCPaths) Then
+                    If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strServerDomainName) Then
                         ' It will not perform any action here
                     Else
                         Call MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, GStr_MsgCap)
@@ -270,13 +270,13 @@ Partial Public Class frmSVWizard
         End If
 
         'To get the computer name from path
-        ReportHelpers.GetComputerNameFromUncPath(UNCPath, ServerNETBIOSName)
+        NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(UNCPath, ServerNETBIOSName)
         'To get the doamin name to which the computer belongs to.
-        ReportHelpers.GetComputerDomainName(ServerNETBIOSName, Nothing, Nothing, True, Me.Handle.ToInt32, strServerDomainName, NETBIOSDomainName, ObjInvalidUNCPaths)
+        NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(ServerNETBIOSName, Nothing, Nothing, True, Me.Handle.ToInt32, strServerDomainName, NETBIOSDomainName, ObjInvalidUNCPaths)
 
         ' A domain is attached only when both names are non-empty. Otherwise the folder is added
         ' with an empty domain.
-        If Not ReportHelpers.ISEmpty(strServerDomainName) And Not ReportHelpers.ISEmpty(NETBIOSDomainName) Then
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strServerDomainName) And Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(NETBIOSDomainName) Then
             Dim strReferredNETBIOSName As String = String.Empty
             strReferredNETBIOSName = "D" & strServerDomainName & "\" & NETBIOSDomainName
             ' A backslash after the leading two characters means a share or folder part follows,
@@ -333,7 +333,7 @@ L2:     WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Mai
                 AccountGridView.Rows.Add(LCase(strUserName))
                 SearchTextBox.Text = String.Empty
             Else
-                MessageBox.Show(ReportHelpers.Quotes(strUserName) & " already exists in the list.", GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show(NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strUserName) & " already exists in the list.", GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
         Else
             MessageBox.Show("Enter a valid account name in Domain Name\Account Name format.", GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)

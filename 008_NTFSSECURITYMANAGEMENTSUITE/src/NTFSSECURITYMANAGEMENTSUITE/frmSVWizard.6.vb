@@ -359,7 +359,7 @@ Partial Public Class frmSVWizard
                     blnIncludeSubFolders = objSharedFolderInfo.IncludeSubFolders
                     idx = objSharedFolderInfo.SubFolderLevel
                     ' extract the server name
-                    If Not ReportHelpers.GetComputerNameFromUncPath(strFolderPath, strComputerName) Then
+                    If Not NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strFolderPath, strComputerName) Then
                         strComputerName = strFolderPath
                         tempDesc = " (All Shares)"
                     Else

@@ -25,7 +25,7 @@ Partial Public Class frmSVWizard
         cn = Nothing
         rsAccountsList = Nothing
 
-        NtfsSecurityReports.ReportHelpers.ZapSQLTable("[" + NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() + "SVtblAccountsList]", strDBName, "[ReportID] = " & NtfsSecurityReports.ReportHelpers.Quotes(strReportID))
+        NtfsSecurityReports.ReportHelpers.ZapSQLTable("[" + NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() + "SVtblAccountsList]", strDBName, "[ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID))
 
         If NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(cn, strDBName) Then
 
@@ -41,7 +41,7 @@ Partial Public Class frmSVWizard
                         rsAccountsList.AddNew()
 
                         ' A blank task name leaves the TaskName column unset.
-                        If NtfsSecurityReports.ReportHelpers.ISEmpty(VB.Trim(strTaskName)) = False Then
+                        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(VB.Trim(strTaskName)) = False Then
                             rsAccountsList("TaskName").Value = strTaskName
                         End If
 
@@ -98,7 +98,7 @@ Partial Public Class frmSVWizard
         cn = Nothing
         rsAccountsList = Nothing
 
-        NtfsSecurityReports.ReportHelpers.DeleteTableRows("tblAccountsList", strDBName, "[ReportID] = " & NtfsSecurityReports.ReportHelpers.Quotes(strReportID))
+        NtfsSecurityReports.ReportHelpers.DeleteTableRows("tblAccountsList", strDBName, "[ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID))
 
         cn = CreateObject("ADODB.Connection")
 
@@ -116,7 +116,7 @@ Partial Public Class frmSVWizard
 
                         rsAccountsList.AddNew()
 
-                        If NtfsSecurityReports.ReportHelpers.ISEmpty(VB.Trim(strTaskName)) = False Then
+                        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(VB.Trim(strTaskName)) = False Then
                             rsAccountsList("TaskName").Value = strTaskName
                         End If
 
@@ -208,7 +208,7 @@ Partial Public Class frmSVWizard
 
         Dim collComputerNamesListAll As New List(Of String)
 
-        If NtfsSecurityReports.ReportHelpers.ISEmpty(strFilePathName) = False Then
+        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilePathName) = False Then
 
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
@@ -259,7 +259,7 @@ Partial Public Class frmSVWizard
                         ' AddServerDetails1.
                         If NTFSSecurityManagementSuiteCommon.mGlob.GB_FullVersion = False Then
 
-                            If NtfsSecurityReports.ReportHelpers.GetComputerNameFromUncPath(strComputer, strServerName) Then
+                            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strComputer, strServerName) Then
 
                                 ' Only servers whose domain lookup failed go into
                                 ' collComputerNamesListAll. Later paths on such a server skip the
@@ -268,9 +268,9 @@ Partial Public Class frmSVWizard
                                 ' looked up again for every path.
                                 If Not collComputerNamesListAll.Contains(strServerName) Then
 
-                                    If NtfsSecurityReports.ReportHelpers.GetComputerDomainName(strServerName, Nothing, Nothing, True, Me.Handle.ToInt32, strDomainNetbiosName, strDomainName, arrMessages) = True Then
+                                    If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strServerName, Nothing, Nothing, True, Me.Handle.ToInt32, strDomainNetbiosName, strDomainName, arrMessages) = True Then
 
-                                        If NtfsSecurityReports.ReportHelpers.ISEmpty(strDomainNetbiosName) Then
+                                        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomainNetbiosName) Then
                                             MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap)
                                             GoTo AddServerDetails
                                         Else
@@ -303,13 +303,13 @@ Partial Public Class frmSVWizard
                         End If
 
 AddServerDetails1:
-                        If NtfsSecurityReports.ReportHelpers.GetComputerNameFromUncPath(strComputer, strServerName) Then
+                        If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strComputer, strServerName) Then
 
                             If Not collComputerNamesListAll.Contains(strServerName) Then
 
-                                If NtfsSecurityReports.ReportHelpers.GetComputerDomainName(strServerName, Nothing, Nothing, True, Me.Handle.ToInt32, strDomainNetbiosName, strDomainName, arrMessages) = True Then
+                                If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strServerName, Nothing, Nothing, True, Me.Handle.ToInt32, strDomainNetbiosName, strDomainName, arrMessages) = True Then
 
-                                    If NtfsSecurityReports.ReportHelpers.ISEmpty(strDomainNetbiosName) Then
+                                    If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomainNetbiosName) Then
                                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap)
                                         GoTo AddServerDetails
                                     Else
@@ -342,7 +342,7 @@ AddServerDetails1:
 AddServerDetails1a:
                         If Not collComputerNamesListAll.Contains(strServerName) Then
 
-                            If NtfsSecurityReports.ReportHelpers.ISEmpty(strDomainNetbiosName) = False And NtfsSecurityReports.ReportHelpers.ISEmpty(strDomainName) = False Then
+                            If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomainNetbiosName) = False And NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomainName) = False Then
 
                                 Dim strDomainComputerOld As String
 

@@ -40,20 +40,20 @@ Partial Public Class frmSVWizard
 
         ' Nothing is deleted or written unless both the database path and the report ID are
         ' non-empty.
-        If ReportHelpers.ISEmpty(DBPath) = False And ReportHelpers.ISEmpty(LastReportID) = False Then
+        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(DBPath) = False And NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(LastReportID) = False Then
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 ' The report's existing rows are deleted first, so saving the same report again
                 ' replaces its folder settings instead of adding duplicates.
-                Call ReportHelpers.DeleteTableRows("[tblVulnerabilitiesFolderLevels]", DBPath, "[ReportID] = " & ReportHelpers.Quotes(LastReportID))
+                Call ReportHelpers.DeleteTableRows("[tblVulnerabilitiesFolderLevels]", DBPath, "[ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(LastReportID))
 
                 DBConnection = CreateObject("ADODB.Connection")
                 blnConnection = ReportHelpers.OpenConnection(DBConnection, DBPath)
             Else
                 ' On SQL Server the table name is built from the shared table prefix, then
                 ' BackEndTablePath, then the table name.
-                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & BackEndTablePath & "tblVulnerabilitiesFolderLevels]", DBPath, "[ReportID] = " & ReportHelpers.Quotes(LastReportID))
+                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & BackEndTablePath & "tblVulnerabilitiesFolderLevels]", DBPath, "[ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(LastReportID))
                 blnConnection = ReportHelpers.OpenDBConnectionEx(DBConnection, DBPath)
             End If
 
@@ -62,7 +62,7 @@ Partial Public Class frmSVWizard
             If blnConnection = True Then
 
                 'Open RecordSet
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRecordSet = CreateObject("ADODB.Recordset")
                     ' WHERE 1=2 matches no rows. This opens an empty recordset that is used only
                     ' to append new records with AddNew.
@@ -118,7 +118,7 @@ Partial Public Class frmSVWizard
                         End If
                     Next
 
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Call ReportHelpers.CloseRecordset(objRecordSet, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(objRecordSet)
@@ -127,7 +127,7 @@ Partial Public Class frmSVWizard
                 End If
 
                 'Close DB Connection
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseConnection(DBConnection)
                 Else
                     ReportHelpers.CloseDBConnectionEx(DBConnection)
@@ -140,7 +140,7 @@ Partial Public Class frmSVWizard
 ' Runs on both the normal and the error path, so any object still held is closed here.
 Dispose_Label:
         If Not objRecordSet Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call ReportHelpers.CloseRecordset(objRecordSet, True)
             Else
                 ReportHelpers.CloseRecordsetEx(objRecordSet)
@@ -151,7 +151,7 @@ Dispose_Label:
         If Not DBConnection Is Nothing Then
 
             'Close DB Connection
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call ReportHelpers.CloseConnection(DBConnection)
             Else
                 ReportHelpers.CloseDBConnectionEx(DBConnection)
@@ -185,11 +185,11 @@ Err_Label:
         Dim IncludeLeafNodes As String = String.Empty
         Dim SuffixValue As String = String.Empty
 
-        If ReportHelpers.ISEmpty(dbPath) = False And ReportHelpers.ISEmpty(LastReportID) = False Then
+        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(dbPath) = False And NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(LastReportID) = False Then
 
             ' Existing rows for this report are deleted first, so a repeated save replaces the
             ' earlier settings.
-            ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "SVtblVulnerabilitiesFolderLevels]", dbPath, "[ReportID] = " & ReportHelpers.Quotes(LastReportID))
+            ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "SVtblVulnerabilitiesFolderLevels]", dbPath, "[ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(LastReportID))
             'Open Database Connection
             If ReportHelpers.OpenDBConnectionEx(DBConnection, dbPath) = True Then
                 ' WHERE 1=2 returns an empty recordset that is used only for AddNew.
@@ -250,7 +250,7 @@ Err_Label:
 Dispose_Label:
         ' Close objRecordSet
         If Not objRecordSet Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call ReportHelpers.CloseRecordset(objRecordSet, True)
             Else
                 ReportHelpers.CloseRecordsetEx(objRecordSet)
@@ -259,7 +259,7 @@ Dispose_Label:
 
         'Close DB Connection
         If Not DBConnection Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call ReportHelpers.CloseConnection(DBConnection)
             Else
                 ReportHelpers.CloseDBConnectionEx(DBConnection)
@@ -487,7 +487,7 @@ Err_Label:
                                     AccountGridView.Rows(intIndex).Cells(2).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
 
                                 Else
-                                    Call MessageBox.Show(ReportHelpers.Quotes(strSelectedUser) & " already exists in the list.", NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                                    Call MessageBox.Show(NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strSelectedUser) & " already exists in the list.", NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 End If
                             Next
 

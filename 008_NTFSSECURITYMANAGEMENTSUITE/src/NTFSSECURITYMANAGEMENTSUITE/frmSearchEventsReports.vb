@@ -111,7 +111,7 @@ NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("ChangeAuditor.dat", True)
             End With
             ' On the Access back end, a missing report file is created together with its service
             ' tables, so later connections find a file to open.
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.BACKEND_DATABASE.MSACCESS Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 'Create the blank mdb file
                 If System.IO.File.Exists(m_strReportPath) = False Then
                     StartupModule.GObj_ChangeAudit_DataHandler.CreateMDB(m_strReportPath)
@@ -171,7 +171,7 @@ NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("ChangeAuditor.dat", True)
                 Me.SQlExportQuery = Me.SQlExportQuery & " ORDER BY [Host Name], [Domain Name], [Event ID], [Change made on] DESC"
             End If
             If Not String.IsNullOrEmpty(Me.SQlExportQuery) Then
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.BACKEND_DATABASE.MSACCESS Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If ReportHelpers.OpenOLEDBConnection(Me.mobjMDBOLEDBConnection, Me.m_strReportPath) Then
                         ReportHelpers.FillGridEx(Me.mobjMDBOLEDBConnection, Me.grdReportData, SQlExportQuery)
                     End If
@@ -285,7 +285,7 @@ NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("ChangeAuditor.dat", True)
                 ' 5144 go to the share table, 4670 to the change table and 4663 to the file table.
                 ' Any other ID leaves strReportName empty.
                 If strEventId = "5140" OrElse strEventId = "5142" OrElse strEventId = "5144" OrElse strEventId = "5143" Then
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.BACKEND_DATABASE.MSACCESS Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         strReportName = "NTFS_Share_Events_Dumps"
                     Else
                         ' On SQL Server with a single database, the table name is prefixed with
@@ -300,7 +300,7 @@ NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("ChangeAuditor.dat", True)
                     End If
                 Else
                     If strEventId = "4670" Then
-                        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.BACKEND_DATABASE.MSACCESS Then
+                        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             strReportName = "NTFS_Change_Events_Dumps"
                         Else
                             If Me.mSingleDBUsed = True Then
@@ -310,7 +310,7 @@ NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("ChangeAuditor.dat", True)
                             End If
                         End If
                     ElseIf strEventId = "4663" Then
-                        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.BACKEND_DATABASE.MSACCESS Then
+                        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             strReportName = "NTFS_File_Events_Dumps"
                         Else
                             If Me.mSingleDBUsed = True Then
@@ -361,24 +361,24 @@ NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("ChangeAuditor.dat", True)
         dtTime = CDate(strTime.ToString(CultureInfo.InvariantCulture))
 
         Try
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.BACKEND_DATABASE.MSACCESS Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 If ReportHelpers.OpenOLEDBConnection(objMDBConnection, Me.m_strReportPath) = True Then
                     If strEventId = "5140" OrElse strEventId = "5142" OrElse strEventId = "5144" OrElse strEventId = "5143" Then
                         ' Access compares against a #...# literal in 12-hour form with an AM/PM
                         ' marker. A time of 14:05:09 is written as 02:05:09 PM. The marker comes
                         ' from the current culture, because no culture is passed to ToString.
                         strqry = "SELECT * FROM [" & strReportName & "] WHERE  [Domain Name]=" & _
-                            ReportHelpers.Quotes(sDomainName) & " AND [Host Name]=" & ReportHelpers.Quotes(sHostName) & _
-                            " AND [Event ID]=" & ReportHelpers.Quotes(strEventId) & " AND [Change made on] =" & "#" & dtTime.ToString("yyyy-MM-dd hh:mm:ss tt") & "#"
+                            NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sDomainName) & " AND [Host Name]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sHostName) & _
+                            " AND [Event ID]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEventId) & " AND [Change made on] =" & "#" & dtTime.ToString("yyyy-MM-dd hh:mm:ss tt") & "#"
                     Else
                         If strEventId = "4670" Then
                             strqry = "SELECT * FROM [" & strReportName & "] WHERE  [Domain Name]=" & _
-                                ReportHelpers.Quotes(sDomainName) & " AND [Host Name]=" & _
-                                ReportHelpers.Quotes(sHostName) & " AND [Event ID]=" & ReportHelpers.Quotes(strEventId) & " AND [Change made on] =" & "#" & dtTime.ToString("yyyy-MM-dd hh:mm:ss tt") & "#"
+                                NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sDomainName) & " AND [Host Name]=" & _
+                                NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sHostName) & " AND [Event ID]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEventId) & " AND [Change made on] =" & "#" & dtTime.ToString("yyyy-MM-dd hh:mm:ss tt") & "#"
                         ElseIf strEventId = "4663" Then
                             strqry = "SELECT * FROM [" & strReportName & "] WHERE  [Domain Name]=" & _
-ReportHelpers.Quotes(sDomainName) & " AND [Host Name]=" & ReportHelpers.Quotes(sHostName) & _
-" AND [Event ID]=" & ReportHelpers.Quotes(strEventId) & " AND [Change made on] =" & "#" & dtTime.ToString("yyyy-MM-dd hh:mm:ss tt") & "#"
+NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sDomainName) & " AND [Host Name]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sHostName) & _
+" AND [Event ID]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEventId) & " AND [Change made on] =" & "#" & dtTime.ToString("yyyy-MM-dd hh:mm:ss tt") & "#"
                         End If
 
                     End If
@@ -447,17 +447,17 @@ ReportHelpers.Quotes(sDomainName) & " AND [Host Name]=" & ReportHelpers.Quotes(s
                         ' SQL Server gets the time as a quoted invariant-culture string, in
                         ' MM/dd/yyyy HH:mm:ss form. That is 24-hour, so 2 PM is written as 14.
                         strqry = "SELECT * FROM [" & strReportName & "] WHERE  [Domain Name]=" & _
-                            ReportHelpers.Quotes(sDomainName) & " AND [Host Name]=" & ReportHelpers.Quotes(sHostName) & _
-                            " AND [Event ID]=" & ReportHelpers.Quotes(strEventId) & " AND [Change made on] =" & ReportHelpers.Quotes(dtTime.ToString(CultureInfo.InvariantCulture))
+                            NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sDomainName) & " AND [Host Name]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sHostName) & _
+                            " AND [Event ID]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEventId) & " AND [Change made on] =" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(dtTime.ToString(CultureInfo.InvariantCulture))
                     Else
                         If strEventId = "4670" Then
                             strqry = "SELECT * FROM [" & strReportName & "] WHERE  [Domain Name]=" & _
-                                ReportHelpers.Quotes(sDomainName) & " AND [Host Name]=" & _
-                                ReportHelpers.Quotes(sHostName) & " AND [Event ID]=" & ReportHelpers.Quotes(strEventId) & " AND [Change made on] =" & ReportHelpers.Quotes(dtTime.ToString(CultureInfo.InvariantCulture))
+                                NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sDomainName) & " AND [Host Name]=" & _
+                                NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sHostName) & " AND [Event ID]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEventId) & " AND [Change made on] =" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(dtTime.ToString(CultureInfo.InvariantCulture))
                         ElseIf strEventId = "4663" Then
                             strqry = "SELECT * FROM [" & strReportName & "] WHERE  [Domain Name]=" & _
-                        ReportHelpers.Quotes(sDomainName) & " AND [Host Name]=" & ReportHelpers.Quotes(sHostName) & _
-                        " AND [Event ID]=" & ReportHelpers.Quotes(strEventId) & " AND [Change made on] =" & ReportHelpers.Quotes(dtTime.ToString(CultureInfo.InvariantCulture))
+                        NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sDomainName) & " AND [Host Name]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sHostName) & _
+                        " AND [Event ID]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEventId) & " AND [Change made on] =" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(dtTime.ToString(CultureInfo.InvariantCulture))
                         End If
                     End If
 
@@ -577,13 +577,13 @@ ReportHelpers.Quotes(sDomainName) & " AND [Host Name]=" & ReportHelpers.Quotes(s
             ' Action names are matched case-insensitively and cover both the toolbar and the
             ' context-menu items.
             If String.Compare(strAction, "Export", True) = 0 OrElse String.Compare(strAction, "mnuExport", True) = 0 Then
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.BACKEND_DATABASE.MSACCESS Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.ShowExportViewerEx(Me.SQlExportQuery, NTFSSecurityManagementSuiteCommon.mVariables.ReportViewerShowTypeEnum.ShowExportDialog, Me.SearchTemplateNameBox.Text, StrTitle, Me.m_strReportPath, Me.grdReportData.ColumnCount, "")
                 Else
                     ReportHelpers.ShowExportViewer(Me.SQlExportQuery, NTFSSecurityManagementSuiteCommon.mVariables.ReportViewerShowTypeEnum.ShowExportDialog, Me.SearchTemplateNameBox.Text, StrTitle, Me.SQLDatabase, Me.mstrSQLServerName, Me.mstrSQLServerInstance, Me.mstrPort, Me.mAuthenticationMode, Me.grdReportData.ColumnCount, "")
                 End If
             ElseIf String.Compare(strAction, "email", True) = 0 OrElse String.Compare(strAction, "mnuEmail", True) = 0 Then
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.BACKEND_DATABASE.MSACCESS Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.ShowEmailDialogEx(Me.SearchTemplateNameBox.Text, StrTitle, Me.SQlExportQuery, True, Me.m_strReportPath)
                 Else
                     ReportHelpers.ShowEmailDialog(Me.SearchTemplateNameBox.Text, StrTitle, Me.SQlExportQuery, True, Me.SQLDatabase, Me.mstrSQLServerName, Me.mstrSQLServerInstance, Me.mstrPort, Me.mAuthenticationMode)
@@ -702,7 +702,7 @@ ReportHelpers.Quotes(sDomainName) & " AND [Host Name]=" & ReportHelpers.Quotes(s
                 ' whatever order the generated query gives.
                 If Not String.IsNullOrEmpty(SQlExportQuery) Then
                     'Fill the grdreportdata
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.BACKEND_DATABASE.MSACCESS Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         If ReportHelpers.OpenOLEDBConnection(Me.mobjMDBOLEDBConnection, Me.m_strReportPath) Then
                             ReportHelpers.FillGridEx(Me.mobjMDBOLEDBConnection, Me.grdReportData, SQlExportQuery)
                         End If

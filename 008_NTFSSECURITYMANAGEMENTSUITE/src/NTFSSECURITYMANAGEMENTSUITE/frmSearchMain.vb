@@ -462,7 +462,7 @@ Err_Handler:
             objConnection = CreateObject("ADODB.Connection")
             objRecordset = CreateObject("ADODB.Recordset")
             If ReportHelpers.OpenConnection(objConnection, strDBFullPath) = True Then
-                If ReportHelpers.OpenRecordSet(objRecordset, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE [TaskName] = " & ReportHelpers.Quotes(strReportID), objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly) = True Then
+                If ReportHelpers.OpenRecordSet(objRecordset, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID), objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly) = True Then
                     ' Only the first matching row is read. A flag is True only when its column
                     ' holds exactly "Y"; any other value gives False.
                     If Not objRecordset.EOF Then
@@ -482,7 +482,7 @@ Err_Handler:
 
                 ' On SQL Server the table name is the GetSQLTablesName() prefix plus "PowerSearch"
                 ' plus the base table name.
-                If mGlob.OpenRecordsetEx(objConnection, objRecordset, "SELECT * FROM [" & GetSQLTablesName() & "PowerSearchtblFolderPermReportLevelOptions] WHERE [TaskName] = " & ReportHelpers.Quotes(strReportID)) = True Then
+                If mGlob.OpenRecordsetEx(objConnection, objRecordset, "SELECT * FROM [" & GetSQLTablesName() & "PowerSearchtblFolderPermReportLevelOptions] WHERE [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID)) = True Then
                     If Not objRecordset.EOF Then
                         blnHideIdenticalPermissions = IIf(objRecordset("Hide Identical Permissions").Value = "Y", True, False)
                         blnIncludeFiles = IIf(objRecordset("Include Files").Value = "Y", True, False)
@@ -543,7 +543,7 @@ Err_Handler:
 
                 ' Nothing is deleted unless the user answers Yes. With no selection the click does
                 ' nothing.
-                ResultForDelete = MessageBox.Show("Do you want to delete " & (ReportHelpers.Quotes(strReportName)) & "?", GStr_MsgCap, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+                ResultForDelete = MessageBox.Show("Do you want to delete " & (NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName)) & "?", GStr_MsgCap, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                 If ResultForDelete = Windows.Forms.DialogResult.Yes Then
                     RemoveSearch(strReportName)
                 End If
@@ -611,11 +611,11 @@ Err_Handler:
 
                 ' The local backend takes the bare table name from the array, not strTableName,
                 ' and works on PowerSearch.dat.
-                ReportHelpers.DeleteTableRows(strTable, CurrentPath("PowerSearch.dat", True), "[TaskName]=" & ReportHelpers.Quotes(SearchName))
+                ReportHelpers.DeleteTableRows(strTable, CurrentPath("PowerSearch.dat", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(SearchName))
 
             Else
 
-                ReportHelpers.ZapSQLTable(strTableName, GetSQLDBName(), "[TaskName]=" & ReportHelpers.Quotes(SearchName))
+                ReportHelpers.ZapSQLTable(strTableName, GetSQLDBName(), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(SearchName))
 
             End If
 
@@ -797,11 +797,11 @@ Err_Handler:
                     objRecordset = CreateObject("ADODB.Recordset")
                     ' The local backend opens this recordset with adLockOptimistic, while the SQL
                     ' backend goes through mGlob.OpenRecordsetEx.
-                    blnDirectoryExists = ReportHelpers.OpenRecordSet(objRecordset, "Select * from [tblExactAccountsList] where [TaskName]=" & ReportHelpers.Quotes(ReportName), objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
+                    blnDirectoryExists = ReportHelpers.OpenRecordSet(objRecordset, "Select * from [tblExactAccountsList] where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReportName), objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 Else
                     ' The SQL table name adds the GetTableResName("Power Search") segment between
                     ' the GetSQLTablesName() prefix and the base name.
-                    blnDirectoryExists = mGlob.OpenRecordsetEx(objConnection, objRecordset, "Select * from [" & GetSQLTablesName() & StartupModule.GObj_DataHandler.GetTableResName("Power Search") & "tblExactAccountsList] where [TaskName]=" & ReportHelpers.Quotes(ReportName))
+                    blnDirectoryExists = mGlob.OpenRecordsetEx(objConnection, objRecordset, "Select * from [" & GetSQLTablesName() & StartupModule.GObj_DataHandler.GetTableResName("Power Search") & "tblExactAccountsList] where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReportName))
                 End If
 
                 If blnDirectoryExists = True Then

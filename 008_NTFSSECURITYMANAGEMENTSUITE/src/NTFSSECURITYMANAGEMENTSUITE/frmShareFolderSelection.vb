@@ -351,7 +351,7 @@ Public Class frmShareFolderSelection
                     strHostNames = strHostNames.Remove(Len(strHostNames) - 1, 1)
                 End If
                 colSharedFoldersInfo = New Collection
-                If ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     mobjConnSQL = CreateObject("ADODB.Connection")
                     blnIsOpen = ReportHelpers.OpenConnection(mobjConnSQL, strDBName)
                     If blnIsOpen Then
@@ -367,7 +367,7 @@ Public Class frmShareFolderSelection
                         ReportHelpers.CloseConnection(mobjConnSQL)
                     End If
                 Else
-                    If ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.SQLServer Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         blnIsOpen = ReportHelpers.OpenDBConnectionEx(mobjConnSQL, strDBName)
                         If blnIsOpen Then
                             blnSucess = mGlob.OpenRecordsetEx(mobjConnSQL, mobjRSSQL, "Select * from [" & ADConnectionManager.GetSQLTablesName() & strTemp & "tblShares] where [ServerName] in (" & strHostNames & ")")
@@ -411,21 +411,21 @@ Public Class frmShareFolderSelection
         strEnumObjectType = Mid(strEnumObjectName, InStr(strEnumObjectName, "-") + 1)
 
 
-        If ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             mobjConnSQL = CreateObject("ADODB.Connection")
             blnIsOpen = ReportHelpers.OpenConnection(mobjConnSQL, StartupModule.GObj_DataHandler.DbName("Power Search"))
         Else
-            If ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.SQLServer Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnIsOpen = ReportHelpers.OpenDBConnectionEx(mobjConnSQL, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 strGetRes = StartupModule.GObj_DataHandler.GetTableResName("Power Search")
             End If
         End If
         If blnIsOpen Then
-            If ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mobjRSSQL = CreateObject("ADODB.Recordset")
                 blnSucess = ReportHelpers.OpenRecordSet(mobjRSSQL, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " And [Enum Object Type] = " & Quotes(strEnumObjectName), mobjConnSQL, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
             Else
-                If ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.SQLServer Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     blnSucess = mGlob.OpenRecordsetEx(mobjConnSQL, mobjRSSQL, "Select * from [" & ADConnectionManager.GetSQLTablesName() & strGetRes & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " And [Enum Object Type] = " & Quotes(strEnumObjectName))
                 End If
             End If
@@ -445,13 +445,13 @@ Public Class frmShareFolderSelection
                     mobjRSSQL.MoveNext()
 
                 End While
-                If ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(mobjRSSQL)
                 Else
                     ReportHelpers.CloseRecordsetEx(mobjRSSQL)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(mobjConnSQL)
             Else
                 ReportHelpers.CloseDBConnectionEx(mobjConnSQL)
@@ -521,7 +521,7 @@ Public Class frmShareFolderSelection
         Dim strEnumObjectType As String = Mid(strEnumObjectName, InStr(strEnumObjectName, "-") + 1)
 
         If mColHosts.Count > 0 Then
-            If ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 strResourceName = String.Empty
             End If
             For Each strHost As String In mColHosts
@@ -559,7 +559,7 @@ Public Class frmShareFolderSelection
             Cursor.Current = Cursors.WaitCursor
             If blnIsRefresh = False Then
                 strTaskName = CStr("Reports-Enumeration-Shares")
-                strReadRes = CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                strReadRes = CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
                 If HasHostSelectionChanged(mColHosts, strTaskName, strReadRes, StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) = True Then
                     CollectFolders(mColHosts, False)
                 End If
@@ -567,7 +567,7 @@ Public Class frmShareFolderSelection
                 CollectFolders(mColHosts, True)
             End If
 
-            ProcessExistingHostInput(mColHosts, SharesTree, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))), StartupModule.GObj_DataHandler.GetTableResName("Enumerator"), True)
+            ProcessExistingHostInput(mColHosts, SharesTree, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))), StartupModule.GObj_DataHandler.GetTableResName("Enumerator"), True)
 
             Me.OkButton.Enabled = IsAnySharedFolderSelectedInTreeview(SharesTree)
             Cursor.Current = Cursors.Default
@@ -602,7 +602,7 @@ Public Class frmShareFolderSelection
             Cursor.Current = Cursors.WaitCursor
             If blnIsRefresh = False Then
                 strTaskName = CStr("Reports-Enumeration-Shares")
-                strReadRes = CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                strReadRes = CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
                 If HasHostSelectionChanged(mColHosts, strTaskName, strReadRes, StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) = True Then
                     CollectFolders(mColHosts, False)
                 End If
@@ -614,7 +614,7 @@ Public Class frmShareFolderSelection
                 SharesTree.Nodes.Clear()
             End If
 
-            ProcessExistingHostInput(mColHosts, SharesTree, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))), StartupModule.GObj_DataHandler.GetTableResName("Enumerator"), True)
+            ProcessExistingHostInput(mColHosts, SharesTree, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))), StartupModule.GObj_DataHandler.GetTableResName("Enumerator"), True)
 
             Me.OkButton.Enabled = IsAnySharedFolderSelectedInTreeview(SharesTree)
             Cursor.Current = Cursors.Default
@@ -638,18 +638,18 @@ Public Class frmShareFolderSelection
         Dim strHostName As String
         Dim strGetRes As String = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             mobjConnSQL = CreateObject("ADODB.Connection")
             blnIsOpen = ReportHelpers.OpenConnection(mobjConnSQL, StartupModule.GObj_DataHandler.DbName("Power Search"))
-        ElseIf ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.SQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             blnIsOpen = ReportHelpers.OpenDBConnectionEx(mobjConnSQL, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
             strGetRes = StartupModule.GObj_DataHandler.GetTableResName("Power Search")
         End If
         If blnIsOpen Then
-            If ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mobjRSSQL = CreateObject("ADODB.Recordset")
                 blnSucess = ReportHelpers.OpenRecordSet(mobjRSSQL, "Select * from tblHostsListForObjectEnum where [TaskName] = " & Quotes(strRepName), mobjConnSQL, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnSucess = mGlob.OpenRecordsetEx(mobjConnSQL, mobjRSSQL, "Select * from [" & ADConnectionManager.GetSQLTablesName() & strGetRes & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(strRepName))
             End If
             If blnSucess Then
@@ -657,7 +657,7 @@ Public Class frmShareFolderSelection
                 While mobjRSSQL.eof = False
                     strHostName = String.Empty
                     strHostName = mobjRSSQL("Host Name").value
-                    If Not ReportHelpers.ISEmpty(strHostName) Then
+                    If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strHostName) Then
                         If Not mColHosts.Contains(strHostName) Then
                             mColHosts.Add(strHostName)
                         End If
@@ -665,7 +665,7 @@ Public Class frmShareFolderSelection
                     mobjRSSQL.MoveNext()
                 End While
 
-                If ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(mobjRSSQL)
                 Else
                     ReportHelpers.CloseRecordsetEx(mobjRSSQL)
@@ -673,7 +673,7 @@ Public Class frmShareFolderSelection
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(mobjConnSQL)
             Else
                 ReportHelpers.CloseDBConnectionEx(mobjConnSQL)
@@ -858,11 +858,11 @@ Public Class frmShareFolderSelection
 
         Cursor.Current = Cursors.WaitCursor
 
-        If ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConnection = CreateObject("ADODB.Connection")
             blnConnBol = ReportHelpers.OpenConnection(objConnection, StartupModule.GObj_DataHandler.DbName("Power Search"))
         Else
-            If ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.SQLServer Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnConnBol = ReportHelpers.OpenDBConnectionEx(objConnection, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 strReadRes = StartupModule.GObj_DataHandler.GetTableResName("Power Search")
             End If
@@ -870,11 +870,11 @@ Public Class frmShareFolderSelection
         strSqlCommand = "Select * from [" & ADConnectionManager.GetSQLTablesName() & strReadRes & "tblSharedFoldersList] where [TaskName] = " & Quotes(strTableName)
 
         If blnConnBol Then
-            If ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objRS = CreateObject("ADODB.Recordset")
                 blnRecordsetBol = ReportHelpers.OpenRecordSet(objRS, strSqlCommand, objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
             Else
-                If ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.SQLServer Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     blnRecordsetBol = mGlob.OpenRecordsetEx(objConnection, objRS, strSqlCommand)
                 End If
 
@@ -890,7 +890,7 @@ Public Class frmShareFolderSelection
                     objRS.MoveNext()
                 End While
 
-                If ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(objRS)
                 Else
                     ReportHelpers.CloseRecordsetEx(objRS)
@@ -898,7 +898,7 @@ Public Class frmShareFolderSelection
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(objConnection)
             Else
                 ReportHelpers.CloseDBConnectionEx(objConnection)
@@ -1069,14 +1069,14 @@ Public Class frmShareFolderSelection
             Cursor.Current = Cursors.WaitCursor
             If blnIsRefresh = False Then
                 strTaskName = CStr("Reports-Enumeration-Shares")
-                strReadRes = CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                strReadRes = CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
                 If HasHostSelectionChanged(mColHosts, strTaskName, strReadRes, StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) = True Then
                     CollectFolders(mColHosts, False)
                 End If
             Else
                 CollectFolders(mColHosts, True)
             End If
-            ProcessExistingHostInput(mColHosts, SharesTree, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.BackEndDB.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))), StartupModule.GObj_DataHandler.GetTableResName("Enumerator"), True)
+            ProcessExistingHostInput(mColHosts, SharesTree, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))), StartupModule.GObj_DataHandler.GetTableResName("Enumerator"), True)
             Me.OkButton.Enabled = IsAnySharedFolderSelectedInTreeview(SharesTree)
             Cursor.Current = Cursors.Default
             Me.SharesTree.ExpandAll()

@@ -359,9 +359,9 @@ Public Class frmShareLoadDlg
             ElseIf strProcessName = "AddAllDCAccounts" Then
                 ' Access uses the Enumerator database file name, and SQL Server uses the single
                 ' SQL database name.
-                AddDCAllAccountsListToListView(ReferenceTreeNode, ServerName, IIf(ADConnectionManager.BackEndDatabase = BackEndDB.Access, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                AddDCAllAccountsListToListView(ReferenceTreeNode, ServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")))
             ElseIf strProcessName = "AddAllWKAccounts" Then
-                AddAllWksAccountsListToListView(ReferenceTreeNode, ServerName, IIf(ADConnectionManager.BackEndDatabase = BackEndDB.Access, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                AddAllWksAccountsListToListView(ReferenceTreeNode, ServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")))
             End If
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, MODULE_NAME, "objStatusUpdater_ProcessStart")
@@ -410,9 +410,9 @@ Public Class frmShareLoadDlg
         dao1RecordSet = Nothing
         If ADConnectionManager.BackEndDatabase = 0 Then
             ' ServerName rows are stored with a leading "\\", so the same prefix is added here.
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & ReportHelpers.Quotes("\\" & strServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblDCAllAccounts] where [ServerName] = " & ReportHelpers.Quotes("\\" & strServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblDCAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
         End If
         If ADConnectionManager.BackEndDatabase = 0 Then
             dao1Connection = CreateObject("ADODB.Connection")
@@ -479,9 +479,9 @@ Public Class frmShareLoadDlg
         dao1Connection = Nothing
         dao1RecordSet = Nothing
         If ADConnectionManager.BackEndDatabase = 0 Then
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & ReportHelpers.Quotes("\\" & ServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblAllAccounts] where [ServerName]= " & ReportHelpers.Quotes("\\" & ServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
         End If
         If ADConnectionManager.BackEndDatabase = 0 Then
             dao1Connection = CreateObject("ADODB.Connection")
@@ -743,7 +743,7 @@ Public Class frmShareLoadDlg
                 'Collects Enumerated Details
                 If TestDBForEnumerationRecordsEX(strServerCollection, _
                                             "Reports-Enumeration-Shares", _
-                                            IIf(ADConnectionManager.BackEndDatabase = BackEndDB.Access, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), _
+                                            IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), _
                                             GObj_DataHandler.GetTableResName("Enumerator")) = True Then
                     CollectShareFoldersWithDictionary(strServerCollection, False)
                 End If
@@ -752,7 +752,7 @@ Public Class frmShareLoadDlg
             End If
 
             ' Load the Shared Folders to the Respective Domain
-            LoadSharestoTreeview(strServerCollection, ReferenceNode, IIf(ADConnectionManager.BackEndDatabase = BackEndDB.Access, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator"), True)
+            LoadSharestoTreeview(strServerCollection, ReferenceNode, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator"), True)
             ' After loading, OK depends on IsAnySharedFolderSelectedInTreeview, not on
             ' CheckForServerDomainNodeIsSeleted.
             OkButton.Enabled = IsAnySharedFolderSelectedInTreeview(tvwUserListServers)
@@ -778,7 +778,7 @@ Public Class frmShareLoadDlg
                 If InStr(srtNames, "\") Then srtNames = Mid(srtNames, InStr(srtNames, "\") + 1) Else srtNames = Mid(srtNames, 2)
                 ' Src is stored as "\\" plus the computer name. The result is True on the first
                 ' server with no status row. An empty list returns False, so no scan runs.
-                strQuery = "Select * from [" & ADConnectionManager.GetSQLTablesName() & tableresname & "tblStatus]where [Src] = " & ReportHelpers.Quotes("\\" & srtNames) & "  And [ReportName] = " & ReportHelpers.Quotes(varDomainServerName)
+                strQuery = "Select * from [" & ADConnectionManager.GetSQLTablesName() & tableresname & "tblStatus]where [Src] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & srtNames) & "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(varDomainServerName)
                 If ReportHelpers.HasData(strQuery, strDbName) = False Then
                     blnIsNoRecord = True
                     Exit For
@@ -894,7 +894,7 @@ Public Class frmShareLoadDlg
                         If InStr(strName, "\") Then strName = Mid(strName, InStr(strName, "\") + 1)
                         ' Each name becomes a quoted "\\name" followed by a comma. Two servers
                         ' give two quoted entries, and the trailing comma is removed next.
-                        strPath = strPath & ReportHelpers.Quotes("\\" & strName) & ","
+                        strPath = strPath & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strName) & ","
                     Next
                 End If
             End If

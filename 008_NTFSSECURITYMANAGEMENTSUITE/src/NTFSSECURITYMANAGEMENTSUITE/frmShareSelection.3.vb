@@ -70,7 +70,7 @@ Partial Public Class frmShareSelection
                         NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = DomainType.Workgroup
                     End If
                     Dim DirectoryPath As String = "Settings"
-                    NTFSSecurityManagementSuiteCommon.mGlob.CheckandCreateDatabaseSettings(IO.Path.Combine(NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(DirectoryPath, True), "SQLServerDetails.xml"), IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.MSAccess, "MDB", "SQL"), False, "", "", NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode, True, 30, True, "ShowAll", NTFSSecurityManagementSuiteCommon.ADConnectionManager.IsADDomainControllers, NTFSSecurityManagementSuiteCommon.ADConnectionManager.IsADServers, NTFSSecurityManagementSuiteCommon.ADConnectionManager.IsADWorkstations, True)
+                    NTFSSecurityManagementSuiteCommon.mGlob.CheckandCreateDatabaseSettings(IO.Path.Combine(NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(DirectoryPath, True), "SQLServerDetails.xml"), IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, "MDB", "SQL"), False, "", "", NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode, True, 30, True, "ShowAll", NTFSSecurityManagementSuiteCommon.ADConnectionManager.IsADDomainControllers, NTFSSecurityManagementSuiteCommon.ADConnectionManager.IsADServers, NTFSSecurityManagementSuiteCommon.ADConnectionManager.IsADWorkstations, True)
 
                 Else
                     MessageBox.Show("Select Shares", NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -322,7 +322,7 @@ Partial Public Class frmShareSelection
         ' otherwise the stored shares are reused. A refresh always collects again. The tree is
         ' then loaded from the database in both cases.
         If blnIsRefresh = False Then
-            Dim mFlagServer As Boolean = AnyShareWithoutStatus(mServerArrayList, "Reports-Enumeration-Shares", IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DatabaseType.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.GObj_DataHandler.GetTableResName("Enumerator"))
+            Dim mFlagServer As Boolean = AnyShareWithoutStatus(mServerArrayList, "Reports-Enumeration-Shares", IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.GObj_DataHandler.GetTableResName("Enumerator"))
 
             If mFlagServer = True Then
                 CollectSharedFolders(mServerArrayList, False)
@@ -332,7 +332,7 @@ Partial Public Class frmShareSelection
 
         End If
 
-        LoadSharesToTreeView(mServerArrayList, ReferenceNode, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DatabaseType.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.GObj_DataHandler.GetTableResName("Enumerator"), True, ISProfile)
+        LoadSharesToTreeView(mServerArrayList, ReferenceNode, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.GObj_DataHandler.GetTableResName("Enumerator"), True, ISProfile)
         ' The Confirm state is recalculated from FavoritesTree after every load.
         ConfirmButton.Enabled = ReportHelpers.IsAnySharedFolderSelectedInTreeview(FavoritesTree)
         Cursor.Current = Cursors.Default
@@ -349,7 +349,7 @@ Partial Public Class frmShareSelection
         Dim mReportNameVer As String = Mid(mReportName, InStr(mReportName, "-") + 1)
 
         If mServerList.Count > 0 Then
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.MSAccess Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' mTablePrefix is passed ByVal, so clearing it for Access does not affect the
                 ' caller.
                 mTablePrefix = String.Empty
@@ -367,7 +367,7 @@ Partial Public Class frmShareSelection
                     strCol = Mid(srvName, 2)
 
                 End If
-                mStrCollec = "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName & mTablePrefix & "tblStatus]where [Src] = " & ReportHelpers.Quotes("\\" & strCol) & "  And [ReportName] = " & ReportHelpers.Quotes(mReportNameVer)
+                mStrCollec = "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName & mTablePrefix & "tblStatus]where [Src] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strCol) & "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mReportNameVer)
 
                 ' True is returned as soon as one server has no status row for this report. An
                 ' empty list returns False, so the caller collects nothing.
@@ -457,9 +457,9 @@ Partial Public Class frmShareSelection
 
             ' The Enumerator database or tables are checked for the current back end before
             ' collection writes to them.
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DatabaseType.MSAccess Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DatabaseType.MSSql Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
             mEnumerator.CollectFolderWithDictionary(mScanArrayList, blnIsRefresh)
@@ -501,7 +501,7 @@ Partial Public Class frmShareSelection
                     End If
                     ' Each server becomes a quoted "\\SERVER" entry for the IN list, so "DOM\SRV1"
                     ' and "SRV2" give "\\SRV1" and "\\SRV2". The trailing comma is removed below.
-                    mServerRowValues = mServerRowValues + ReportHelpers.Quotes("\\" & mShareName) & ","
+                    mServerRowValues = mServerRowValues + NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & mShareName) & ","
 
                 Next
 
@@ -518,7 +518,7 @@ Partial Public Class frmShareSelection
 
                 ' The Access database uses a plain tblShares table, while SQL Server prefixes it
                 ' with the tables name and mTablePrefix.
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DatabaseType.MSAccess Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     mReturnValue = CreateObject("ADODB.Connection")
                     If ReportHelpers.OpenConnection(mReturnValue, mNTFSaDITORdb) = True Then
                         mReturnValueShared = CreateObject("ADODB.Recordset")
@@ -531,7 +531,7 @@ Partial Public Class frmShareSelection
                         End If
                         ReportHelpers.CloseConnection(mReturnValue)
                     End If
-                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DatabaseType.MSSql Then
+                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                     If ReportHelpers.OpenDBConnectionEx(mReturnValue, mNTFSaDITORdb) = True Then
                         If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(mReturnValue, mReturnValueShared, "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName & mTablePrefix & "tblShares] where [ServerName] in (" & mServerRowValues & ")") Then

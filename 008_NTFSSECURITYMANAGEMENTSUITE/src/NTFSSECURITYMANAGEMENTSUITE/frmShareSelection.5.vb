@@ -215,9 +215,9 @@ Partial Public Class frmShareSelection
                 ' The parent node's text is passed as the server whose shares are enumerated.
                 ProcessshareinputandConnect(_currentNode.Parent.Text, True, _currentNode, True)
 
-                If ReportHelpers.GetComputerNameFromUncPath(folderPath, ServerName) Then
-                    If ReportHelpers.GetComputerDomainName(ServerName, Nothing, Nothing, True, Me.Handle.ToInt32, strDomain, strDomainwithUserName, strUserNameWithDomain) Then
-                        If Not ReportHelpers.ISEmpty(strDomain) Then
+                If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(folderPath, ServerName) Then
+                    If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(ServerName, Nothing, Nothing, True, Me.Handle.ToInt32, strDomain, strDomainwithUserName, strUserNameWithDomain) Then
+                        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomain) Then
                             _currentPath = _currentNode.Text
                             _currentFolderName = _currentPath
                             ShowProcessingDialog()

@@ -348,7 +348,7 @@ Public Class frmUserAccpicker
             strTableName = If(ADConnectionManager.BackEndDatabase = ConnectionManager.SqlServerDB, "[" & ADConnectionManager.GetSQLTablesName() & "Enumerationtblstatus]", "[tblstatus]")
             'check whether enumeration is required or not
 
-            If Not ReportHelpers.HasData("Select [ReportStatus] from " & strTableName & " where [Src] = " & ReportHelpers.Quotes("\\" & varServers) & " And [ReportName] = " & ReportHelpers.Quotes("Enumeration-UserGroups"), IIf(ADConnectionManager.BackEndDatabase = ConnectionManager.AccessDB, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName())) Then
+            If Not ReportHelpers.HasData("Select [ReportStatus] from " & strTableName & " where [Src] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & varServers) & " And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("Enumeration-UserGroups"), IIf(ADConnectionManager.BackEndDatabase = ConnectionManager.AccessDB, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName())) Then
                 ' iLoop only moves from -1 to 0, so the arrays hold at most one server, at index
                 ' 0.
                 iLoop = iLoop + 1
@@ -575,9 +575,9 @@ ExitModule:
         Dim objRS As Object = Nothing
 
         If ADConnectionManager.BackEndDatabase = ConnectionManager.AccessDB Then
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & ReportHelpers.Quotes("\\" & ServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
         ElseIf ADConnectionManager.BackEndDatabase = ConnectionManager.SqlServerDB Then
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts] where [ServerName]= " & ReportHelpers.Quotes("\\" & ServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
         End If
 
         If ADConnectionManager.BackEndDatabase = ConnectionManager.AccessDB Then
@@ -629,9 +629,9 @@ ExitModule:
         Dim objRS As Object = Nothing
 
         If ADConnectionManager.BackEndDatabase = ConnectionManager.AccessDB Then
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & ReportHelpers.Quotes("\\" & strServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
         ElseIf ADConnectionManager.BackEndDatabase = ConnectionManager.SqlServerDB Then
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblDCAllAccounts] where [ServerName] = " & ReportHelpers.Quotes("\\" & strServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblDCAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
         End If
 
         If ADConnectionManager.BackEndDatabase = ConnectionManager.AccessDB Then

@@ -139,7 +139,7 @@ Partial Public Class frmSVWizard
                         sharefolderInfo.SharedFolderName = sUNCPath
                         blnIncludeSubFolder = sharefolderInfo.IncludeSubFolders
                         intSubFolderLevel = sharefolderInfo.SubFolderLevel
-                        If NtfsSecurityReports.ReportHelpers.GetComputerNameFromUncPath(sUNCPath, strcomputer) = False Then
+                        If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(sUNCPath, strcomputer) = False Then
                             strcomputer = sUNCPath
                             strDescrip = " (All Shares)"
                         Else
@@ -200,7 +200,7 @@ Partial Public Class frmSVWizard
             _importFilePath = MainForm.dlgOpenFile.FileName
         End If
 
-        If Not NtfsSecurityReports.ReportHelpers.ISEmpty(_importFilePath) Then
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(_importFilePath) Then
             mobjProcessingDialog = New NtfsSecurityReports.ProgressDialogController()
             mobjProcessingDialog.DialogCaption = "Importing..."
             mobjProcessingDialog.DataCollectorObject = Me
@@ -327,9 +327,9 @@ ERR_HANDLER:
         conn = Nothing
         rs = Nothing
         If ADConnectionManager.BackEndDatabase = 0 Then
-            strSQL = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & NtfsSecurityReports.ReportHelpers.Quotes("\\" & ServerName)
+            strSQL = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            strSQL = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts] where [ServerName]= " & NtfsSecurityReports.ReportHelpers.Quotes("\\" & ServerName)
+            strSQL = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
         End If
         If ADConnectionManager.BackEndDatabase = 0 Then
             conn = CreateObject("ADODB.Connection")

@@ -77,7 +77,7 @@ Namespace NtfsSecurityReports
 			txtLicenseInfo.Text = vbNullString
 			
 			'Program is not licensed
-			If (ReportHelpers.ISEmpty(Trim(gstrLicenseType))) Then
+			If (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(gstrLicenseType))) Then
 				strText = "Unable to retrieve license information from the license files." & vbCrLf & vbCrLf & "Please uninstall and reinstall the application or contact technical support at support@pelvera.example with the product name and version for more information."
 				AppendRegularText(txtLicenseInfo, strText)
 				

@@ -305,7 +305,7 @@ Friend Class AdvancedFilterForm
 
             Select Case columnType
                 Case 201
-                    headerString = headerString & ReportHelpers.Quotes(Me.ValueTextBox.Text)
+                    headerString = headerString & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(Me.ValueTextBox.Text)
                 Case 7
                     If Not String.IsNullOrEmpty(Trim(Me.ValueTextBox.Text)) Then
                         canAddFilter = IsDate(Trim(Me.ValueTextBox.Text))

@@ -119,7 +119,7 @@ Friend Class CriteriaSettingsForm
 
         If vIsAccount Then
 
-            vSQL = "Select * from tbltCustomList where ReportID = " & ReportHelpers.Quotes(pReportID)
+            vSQL = "Select * from tbltCustomList where ReportID = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(pReportID)
 
             ' Only back-end values 0 and 1 open a connection. Any other value leaves vResult
             ' False, and no custom entries load.
@@ -137,7 +137,7 @@ Friend Class CriteriaSettingsForm
                 vResult = ReportHelpers.OpenDBConnectionEx(vCon, StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
                 vResName = StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo")
                 If vResult Then
-                    vIsRemote = mGlob.OpenRecordsetEx(vCon, vRs, "Select * from [" & ADConnectionManager.GetSQLTablesName() & vResName & "tbltCustomList] where ReportID = " & ReportHelpers.Quotes(pReportID))
+                    vIsRemote = mGlob.OpenRecordsetEx(vCon, vRs, "Select * from [" & ADConnectionManager.GetSQLTablesName() & vResName & "tbltCustomList] where ReportID = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(pReportID))
                 End If
             End If
 
@@ -147,7 +147,7 @@ Friend Class CriteriaSettingsForm
                         vAcctName = LCase(vRs("NodeText").value)
                         ' Rows with empty NodeText are skipped. NodeTag becomes the node tag,
                         ' which SaveCriteria and cmdRemove_Click depend on.
-                        If Not ReportHelpers.ISEmpty(vRs("NodeText").value) Then
+                        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(vRs("NodeText").value) Then
                             vNode = vTreeView.Nodes.Add(vAcctName, vRs("NodeText").value)
                             vNode.Tag = vRs("NodeTag").value
                         End If
@@ -268,7 +268,7 @@ Friend Class CriteriaSettingsForm
 
         ' With no tagged account nodes, CustomGroupsList keeps its earlier value rather than being
         ' cleared.
-        If Not ReportHelpers.ISEmpty(vString) Then
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(vString) Then
             vString = Strings.Left(vString, Len(vString) - 1)
             gReportSettings.CustomGroupsList = vString
         End If
@@ -276,7 +276,7 @@ Friend Class CriteriaSettingsForm
         ' In case of removing the last values this value will be empty.
         ' So assign the value only if the string does not empty.
 
-        If Not ReportHelpers.ISEmpty(vString2) Then
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(vString2) Then
             vString2 = Strings.Left(vString2, Len(vString2) - 1)
             gReportSettings.Criteria2 = vString2
         End If
@@ -394,9 +394,9 @@ Friend Class CriteriaSettingsForm
 
         vRepID = gReportSettings.ReportName
         ' Node keys are lowercased text, so the delete matches rows by lcase of the stored text.
-        ReportHelpers.DeleteTableRows("tbltCustomList", StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"), "ReportID = " & ReportHelpers.Quotes(vRepID) & " and lcase(NodeText) = " & ReportHelpers.Quotes(vNodeName))
+        ReportHelpers.DeleteTableRows("tbltCustomList", StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"), "ReportID = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(vRepID) & " and lcase(NodeText) = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(vNodeName))
 
-        ReportHelpers.DeleteTableRows("tblCriteria2", StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"), "ReportID = " & ReportHelpers.Quotes(vRepID) & " and lcase(Criteria2) = " & ReportHelpers.Quotes(vNodeName))
+        ReportHelpers.DeleteTableRows("tblCriteria2", StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"), "ReportID = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(vRepID) & " and lcase(Criteria2) = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(vNodeName))
 
         ' The neighbour found before the removal is reselected.
         tvwAccounts.SelectedNode = tvwAccounts.Nodes.Item(vPrevNodeName)

@@ -66,9 +66,9 @@ Friend Class CustomViewForm
             End If
         End If
 
-        If ADConnectionManager.BackEndDatabase = eBackEndDatabase.eMSACCESS Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Flage = OpenConnection(adConnection2, GObj_DataHandler.DbName("CustomView"))
-        ElseIf ADConnectionManager.BackEndDatabase = eBackEndDatabase.eMSSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             Flage = OpenDBConnectionEx(adConnection2, GObj_DataHandler.SingleSQLDbName("CustomView"))
             strDBName = GObj_DataHandler.GetTableResName("CustomView")
         End If
@@ -82,7 +82,7 @@ Friend Class CustomViewForm
             ChkString = ChkString & CStr(IIf(Len(PDomain) = 0, "", " And [Domain Name]=" & Quotes(PDomain)))
             ChkString = ChkString & CStr(IIf(Len(PHostName) = 0, "", " And [Host Name]=" & Quotes(PHostName)))
 
-            If ADConnectionManager.BackEndDatabase = eBackEndDatabase.eMSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ChkRs = OpenRecordSet(adrsCustomView, ChkString, adConnection2, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockPessimistic)
             Else
                 ChkRs = mGlob.OpenRecordsetEx(adConnection2, adrsCustomView, ChkString)
@@ -111,13 +111,13 @@ Friend Class CustomViewForm
                         adrsCustomView.CancelUpdate()
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = eBackEndDatabase.eMSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(adrsCustomView, False)
                 Else
                     CloseRecordsetEx(adrsCustomView)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = eBackEndDatabase.eMSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(adConnection2)
             Else
                 CloseDBConnectionEx(adConnection2)
@@ -136,7 +136,7 @@ Friend Class CustomViewForm
 ' either way.
 LocalExit:
         If Not adrsCustomView Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = eBackEndDatabase.eMSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(adrsCustomView, False)
             Else
                 CloseRecordsetEx(adrsCustomView)
@@ -144,7 +144,7 @@ LocalExit:
             adrsCustomView = Nothing
         End If
         If Not adConnection2 Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = eBackEndDatabase.eMSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(adConnection2)
             Else
                 CloseDBConnectionEx(adConnection2)
@@ -172,7 +172,7 @@ local_Err:
     Private Sub frmCustomView_Load(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles MyBase.Load
         Dim RsObjectsAtt As Object = Nothing
 
-        If ADConnectionManager.BackEndDatabase = eBackEndDatabase.eMSACCESS Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' On Access the same connection and recordset objects are created once and reused by
             ' LoadList, LoadCutomizedFields and CmdOk_Click.
             adConnection2 = CreateObject("ADODB.Connection")
@@ -235,10 +235,10 @@ local_Err:
     'Created On     : 08-10-06
     '--------------------------------------------------
     Private Sub LoadList()
-        If ADConnectionManager.BackEndDatabase = eBackEndDatabase.eMSACCESS Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             OpenConnection(adConnection2, GObj_DataHandler.DbName("."))
             OpenRecordSet(adrsCustomView, PQuery, adConnection2, ReportHelpers.CursorTypes.adOpenDynamic, ReportHelpers.LockTypes.adLockPessimistic)
-        ElseIf ADConnectionManager.BackEndDatabase = eBackEndDatabase.eMSSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If OpenDBConnectionEx(adConnection2, GObj_DataHandler.SingleSQLDbName(".")) Then
                 mGlob.OpenRecordsetEx(adConnection2, adrsCustomView, PQuery)
             End If
@@ -257,7 +257,7 @@ local_Err:
             LstFields.SetItemChecked(LstFields.Items.Count - 1, True)
             i = i + 1
         End While
-        If ADConnectionManager.BackEndDatabase = eBackEndDatabase.eMSACCESS Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(adrsCustomView, False)
         Else
             CloseRecordsetEx(adrsCustomView)
@@ -278,7 +278,7 @@ local_Err:
         Dim i As Short
         Dim ChkString As String
         Dim strDBName As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = eBackEndDatabase.eMSSQL Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strDBName = GObj_DataHandler.GetTableResName("CustomView")
         End If
 
@@ -290,10 +290,10 @@ local_Err:
         ChkString = ChkString & CStr(IIf(Len(PDomain) = 0, "", " And [Domain Name]=" & Quotes(PDomain)))
         ChkString = ChkString & CStr(IIf(Len(PHostName) = 0, "", " And [Host Name]=" & Quotes(PHostName)))
 
-        If (ADConnectionManager.BackEndDatabase = eBackEndDatabase.eMSACCESS) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             OpenConnection(adConnection2, GObj_DataHandler.DbName("CustomView"))
             OpenRecordSet(adrsCustomView, ChkString, adConnection2, ReportHelpers.CursorTypes.adOpenDynamic, ReportHelpers.LockTypes.adLockPessimistic)
-        ElseIf (ADConnectionManager.BackEndDatabase = eBackEndDatabase.eMSSQL) Then
+        ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
             If OpenDBConnectionEx(adConnection2, GObj_DataHandler.SingleSQLDbName("CustomView")) Then
                 mGlob.OpenRecordsetEx(adConnection2, adrsCustomView, ChkString)
             End If
@@ -310,7 +310,7 @@ local_Err:
             Next i
             adrsCustomView.MoveNext()
         End While
-        If ADConnectionManager.BackEndDatabase = eBackEndDatabase.eMSACCESS Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(adrsCustomView, False)
         Else
             CloseRecordsetEx(adrsCustomView)

@@ -18,10 +18,10 @@ Partial Friend Class EnterpriseSelectionForm
         Dim processTab As Boolean
         ' Only the Access and SQL Server back ends open a connection. With any other back end,
         ' nothing is deleted or written.
-        If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DBTypeEnum.dbTypeMDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             connection = CreateObject("ADODB.Connection")
             isConnected = OpenConnection(connection, GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DBTypeEnum.dbTypeSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             isConnected = OpenDBConnectionEx(connection, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             tablePrefix = GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
@@ -42,14 +42,14 @@ Partial Friend Class EnterpriseSelectionForm
                     connection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & tablePrefix & "tblSchedules] where [STab] = " & Quotes(tabName), , 128S)
                 End If
                 Call SaveReportHostInputOption(tabName, vbNullString, True, hostInputOption, profileName, listType)
-                If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DBTypeEnum.dbTypeMDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     recordset = CreateObject("ADODB.Recordset")
                     ' The "where 1=2" query returns no rows. The recordset is opened only so
                     ' AddNew can append rows. Here the table is named without the prefix, while
                     ' the delete above uses the prefixed name; for Access, tablePrefix stays
                     ' empty.
                     isRecordsetOpen = OpenRecordSet(recordset, "Select * from tblSchedules where 1=2", connection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DBTypeEnum.dbTypeSQL Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     isRecordsetOpen = mGlob.OpenRecordsetEx(connection, recordset, "Select * from [" & ADConnectionManager.GetSQLTablesName() & tablePrefix & "tblSchedules] where 1=2")
                 End If
                 If isRecordsetOpen Then
@@ -82,14 +82,14 @@ Partial Friend Class EnterpriseSelectionForm
                             recordset.Update()
                         End If
                     Next hostIndex
-                    If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DBTypeEnum.dbTypeMDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(recordset, True)
                     Else
                         CloseRecordsetEx(recordset)
                     End If
                 End If
             Next
-            If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DBTypeEnum.dbTypeMDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(connection)
             Else
                 CloseDBConnectionEx(connection)
@@ -108,10 +108,10 @@ Partial Friend Class EnterpriseSelectionForm
         Dim hostName As String
         Dim tabName As String
         Dim tablePrefix As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DBTypeEnum.dbTypeMDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             connection = CreateObject("ADODB.Connection")
             isConnected = OpenConnection(connection, GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DBTypeEnum.dbTypeSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             isConnected = OpenDBConnectionEx(connection, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             tablePrefix = GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
@@ -120,10 +120,10 @@ Partial Friend Class EnterpriseSelectionForm
                 tabName = reportsTree.Nodes(reportIndex).Name
                 connection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & tablePrefix & "tblSchedules] where [STab] = " & Quotes(tabName), , 128S)
                 Call SaveReportHostInputOption(tabName, vbNullString, True, hostInputOption, profileName, listType)
-                If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DBTypeEnum.dbTypeMDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     recordset = CreateObject("ADODB.Recordset")
                     isRecordsetOpen = OpenRecordSet(recordset, "Select * from tblSchedules where 1=2", connection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DBTypeEnum.dbTypeSQL Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     isRecordsetOpen = mGlob.OpenRecordsetEx(connection, recordset, "Select * from [" & ADConnectionManager.GetSQLTablesName() & tablePrefix & "tblSchedules] where 1=2")
                 End If
                 If isRecordsetOpen Then
@@ -149,14 +149,14 @@ Partial Friend Class EnterpriseSelectionForm
                             recordset.Update()
                         End If
                     Next hostIndex
-                    If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DBTypeEnum.dbTypeMDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(recordset, True)
                     Else
                         CloseRecordsetEx(recordset)
                     End If
                 End If
             Next
-            If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DBTypeEnum.dbTypeMDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(connection)
             Else
                 CloseDBConnectionEx(connection)

@@ -203,7 +203,7 @@ Private Sub LoadScheduleNodes(ByRef ptvwTview As Object, ByVal lstrDomain As Str
 	' it.
 	ReportHelpers.LockWindowUpdate(hwnd.ToInt32)
 	
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DatabaseBackEnd.Access Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             '****** Access implementation
             cnSchedules = CreateObject("ADODB.Connection")
             lNewconn = ReportHelpers.OpenConnection(cnSchedules, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"))
@@ -215,8 +215,8 @@ Private Sub LoadScheduleNodes(ByRef ptvwTview As Object, ByVal lstrDomain As Str
                 lstrsec = StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
 	If lNewconn Then
-            Dim lstrSQL As String = "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & lstrsec & "tblSchedules] where [STab] = " & ReportHelpers.Quotes(lstrDomain)
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DatabaseBackEnd.Access Then
+            Dim lstrSQL As String = "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & lstrsec & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(lstrDomain)
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsSchedules = CreateObject("ADODB.Recordset")
                 lNewRecordSet = ReportHelpers.OpenRecordSet(rsSchedules, lstrSQL, cnSchedules, ReportHelpers.CursorTypes.adOpenDynamic, ReportHelpers.LockTypes.adLockPessimistic)
             Else
@@ -235,11 +235,11 @@ Private Sub LoadScheduleNodes(ByRef ptvwTview As Object, ByVal lstrDomain As Str
                                     If i = 0 Then
                                         Call FindAndCheckNode(rsSchedules("Src Name").value, True)
                                     Else
-                                        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DatabaseBackEnd.Access Then
+                                        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                             rsdomHos = CreateObject("ADODB.Recordset")
-                                            lNewRecordSet1 = ReportHelpers.OpenRecordSet(rsdomHos, "Select [Domain Name], [Host Name] from tblDomainSummaryHostsList where [Domain Name] = " & ReportHelpers.Quotes(rsSchedules("Src Name").Value), cnSchedules, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
+                                            lNewRecordSet1 = ReportHelpers.OpenRecordSet(rsdomHos, "Select [Domain Name], [Host Name] from tblDomainSummaryHostsList where [Domain Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(rsSchedules("Src Name").Value), cnSchedules, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
                                         Else
-                                            lNewRecordSet1 = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(cnSchedules, rsdomHos, "Select [Domain Name], [Host Name] from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & lstrsec & "tblDomainSummaryHostsList] where [Domain Name] = " & ReportHelpers.Quotes(rsSchedules("Src Name").Value))
+                                            lNewRecordSet1 = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(cnSchedules, rsdomHos, "Select [Domain Name], [Host Name] from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & lstrsec & "tblDomainSummaryHostsList] where [Domain Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(rsSchedules("Src Name").Value))
                                         End If
                                         If lNewRecordSet1 Then
                                             Do While Not rsdomHos.EOF
@@ -261,7 +261,7 @@ Private Sub LoadScheduleNodes(ByRef ptvwTview As Object, ByVal lstrDomain As Str
                                                 Call ToggleNodeCheck(tvwEnterprise, New System.Windows.Forms.TreeNodeMouseClickEventArgs(tvwEnterprise.Nodes.Find(lstrHostName, True)(0), System.Windows.Forms.MouseButtons.None, 0, 0, 0))
                                                 rsdomHos.MoveNext()
                                             Loop
-                                            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DatabaseBackEnd.Access Then
+                                            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                                 Call ReportHelpers.CloseRecordset(rsdomHos, True)
                                             Else
                                                 Call ReportHelpers.CloseRecordsetEx(rsdomHos)
@@ -309,7 +309,7 @@ Private Sub SearchAndCheckSchedulesForHostNew(ByRef ptvwTview As Object, ByRef l
 	hwnd = Me.Handle
 	ReportHelpers.LockWindowUpdate(hwnd.ToInt32)
 	
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DatabaseBackEnd.Access Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             '****** Access implementation
             cnSchedules = CreateObject("ADODB.Connection")
             lNewconn = ReportHelpers.OpenConnection(cnSchedules, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"))
@@ -319,8 +319,8 @@ Private Sub SearchAndCheckSchedulesForHostNew(ByRef ptvwTview As Object, ByRef l
                 lstrsec = StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
 	If lNewconn Then
-            Dim lstrSQL As String = "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & lstrsec & "tblSchedules] where [STab] = " & ReportHelpers.Quotes(lstrDomain)
-	If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DatabaseBackEnd.Access Then
+            Dim lstrSQL As String = "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & lstrsec & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(lstrDomain)
+	If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             rsSchedules = CreateObject("ADODB.Recordset")
             lNewRecordSet = ReportHelpers.OpenRecordSet(rsSchedules, lstrSQL, cnSchedules, ReportHelpers.CursorTypes.adOpenDynamic, ReportHelpers.LockTypes.adLockPessimistic)
         Else
@@ -349,7 +349,7 @@ Private Sub SearchAndCheckSchedulesForHostNew(ByRef ptvwTview As Object, ByRef l
                     Loop
                     
                 End If
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DatabaseBackEnd.Access Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseRecordset(rsSchedules, True)
                 Else
                     Call ReportHelpers.CloseRecordsetEx(rsSchedules)
@@ -357,7 +357,7 @@ Private Sub SearchAndCheckSchedulesForHostNew(ByRef ptvwTview As Object, ByRef l
             End If
                 ' Each backend is closed by its own helper, matching how the connection was
                 ' opened.
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DatabaseBackEnd.Access Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseConnection(cnSchedules)
                 Else
                     Call ReportHelpers.CloseDBConnectionEx(cnSchedules)

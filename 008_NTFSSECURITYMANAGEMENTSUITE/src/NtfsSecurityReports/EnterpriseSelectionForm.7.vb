@@ -41,7 +41,7 @@ Partial Friend Class EnterpriseSelectionForm
         ' A backend other than Jet or SQL Server leaves blnRetVal False, and the routine then does
         ' nothing. For Jet, strTableResourceName stays empty, so the table names below carry only
         ' the GetSQLTablesName prefix.
-        If ADConnectionManager.BackEndDatabase = DataBaseType.JetDb Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             '***************************************************************************************************************
             'Initialize the connection infra-structure
             '***************************************************************************************************************
@@ -54,7 +54,7 @@ Partial Friend Class EnterpriseSelectionForm
             Else 'TASK#18122008
                 blnRetVal = ReportHelpers.OpenConnection(objConn, StartupModule.GObj_DataHandler.DbName("Power Search"))
             End If 'TASK#18122008
-        ElseIf ADConnectionManager.BackEndDatabase = DataBaseType.SqlServerDb Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             '***************************************************************************************************************
             'Open the database connection
             '***************************************************************************************************************
@@ -79,11 +79,11 @@ Partial Friend Class EnterpriseSelectionForm
                 ' temporary report name) for searches. No transaction is opened, so an error while
                 ' adding rows leaves only the rows written up to that point. Option 128 is ADO's
                 ' adExecuteNoRecords, so the statement returns no recordset.
-                objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName & strTableResourceName & "tblHostsListForObjectEnum] where [Report Name] = " & ReportHelpers.Quotes(strReportNameForObj) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strEnumObjType), , 128S)
+                objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName & strTableResourceName & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportNameForObj) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjType), , 128S)
             Else 'TASK#18122008
-                objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName & strTableResourceName & "tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strEnumObjType), , 128S) 'TASK#18122008
+                objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName & strTableResourceName & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjType), , 128S) 'TASK#18122008
             End If 'TASK#18122008
-            If ADConnectionManager.BackEndDatabase = DataBaseType.JetDb Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 '********************************************************************************************************
                 'Initialize the recordset infra-structure
                 '********************************************************************************************************
@@ -92,7 +92,7 @@ Partial Friend Class EnterpriseSelectionForm
                 'Open the record set
                 '********************************************************************************************************
                 blnRsOpen = ReportHelpers.OpenRecordSet(objRs, "Select * from tblHostsListForObjectEnum where 1=2", objConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-            ElseIf ADConnectionManager.BackEndDatabase = DataBaseType.SqlServerDb Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 '********************************************************************************************************
                 'Open the record set
                 '********************************************************************************************************
@@ -154,7 +154,7 @@ Partial Friend Class EnterpriseSelectionForm
             '*******************************************************************************************************************
             'Close the connection object
             '*******************************************************************************************************************
-            If ADConnectionManager.BackEndDatabase = DataBaseType.JetDb Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(objConn)
             Else
                 ReportHelpers.CloseDBConnectionEx(objConn)
@@ -185,7 +185,7 @@ Partial Friend Class EnterpriseSelectionForm
             For intCnt = 0 To objTagData.Nodes.Count - 1
                 strResultNode = objTagData.Nodes(intCnt).Name
 
-                objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName & strTableResourceName & "tblSchedules] where [STab] = " & ReportHelpers.Quotes(strResultNode), , 128S)
+                objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName & strTableResourceName & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strResultNode), , 128S)
 
                 ' strSTabName and enmHostInput are handed to this call before being written. Src
                 ' Name and Host Input Option below therefore take the values they hold after it
@@ -251,7 +251,7 @@ ErrHandler:
         LockWindowUpdateForm()
         ' Restoring always reads the Power Search store. SaveEnumeratedHosts instead picks Reports
         ' or Power Search by IsSearchReport.
-        If ADConnectionManager.BackEndDatabase = DataBaseType.JetDb Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             '***************************************************************************************************************
             'Initialize the connection infra-structure
             '***************************************************************************************************************
@@ -272,7 +272,7 @@ ErrHandler:
 
             ' Rows are matched on TaskName alone, so hosts stored under any enum object type for
             ' the task are restored.
-            strSQL = "Select * from [" & ADConnectionManager.GetSQLTablesName & strTableResourceName & "tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strReportName)
+            strSQL = "Select * from [" & ADConnectionManager.GetSQLTablesName & strTableResourceName & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName)
             If ADConnectionManager.BackEndDatabase = 0 Then
                 objRs = CreateObject("ADODB.Recordset")
                 blnRsOpen = ReportHelpers.OpenRecordSet(objRs, strSQL, objConn, ReportHelpers.CursorTypes.adOpenDynamic, ReportHelpers.LockTypes.adLockPessimistic)
@@ -336,7 +336,7 @@ ErrHandler:
             '*******************************************************************************************************************
             'Close the connection object
             '*******************************************************************************************************************
-            If ADConnectionManager.BackEndDatabase = DataBaseType.JetDb Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(objConn)
             Else
                 ReportHelpers.CloseDBConnectionEx(objConn)

@@ -96,15 +96,15 @@ Partial Friend Class frmEnterpriseWithShares
                     If oCurrentNode.Tag = "profilename" Then
                         For Each subnode As TreeNode In oCurrentNode.Nodes
                             For Each subnode2 As TreeNode In subnode.Nodes
-                                ReportHelpers.GetComputerDomainName(subnode2.Name, Nothing, Nothing, True, CInt(Me.Handle.ToInt32), "", "", Nothing)
+                                NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(subnode2.Name, Nothing, Nothing, True, CInt(Me.Handle.ToInt32), "", "", Nothing)
                             Next
                         Next
                     ElseIf oCurrentNode.Tag = "domainname" Then
                         For Each subnode As TreeNode In oCurrentNode.Nodes
-                            ReportHelpers.GetComputerDomainName(subnode.Name, Nothing, Nothing, True, CInt(Me.Handle.ToInt32), "", "", Nothing)
+                            NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(subnode.Name, Nothing, Nothing, True, CInt(Me.Handle.ToInt32), "", "", Nothing)
                         Next
                     Else
-                        ReportHelpers.GetComputerDomainName(oCurrentNode.Name, Nothing, Nothing, True, CInt(Me.Handle.ToInt32), "", "", Nothing)
+                        NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(oCurrentNode.Name, Nothing, Nothing, True, CInt(Me.Handle.ToInt32), "", "", Nothing)
                     End If
                 End If
                 ' A scan-profile server uses its direct parent for the path, not the grandparent,
@@ -118,7 +118,7 @@ Partial Friend Class frmEnterpriseWithShares
                         System.Windows.Forms.Application.DoEvents()
                         My.Forms.MainForm.msg.Text = ""
                     Else
-                        ReportHelpers.GetComputerDomainName(oCurrentNode.Name, Nothing, Nothing, True, CInt(Me.Handle.ToInt32), "", "", Nothing)
+                        NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(oCurrentNode.Name, Nothing, Nothing, True, CInt(Me.Handle.ToInt32), "", "", Nothing)
                     End If
                 End If
             End If

@@ -123,7 +123,7 @@ AddReportNode:
                                 ' The profile type must be known before applying, because both
                                 ' apply routines and the saved host option take it.
                                 If ReportHelpers.GetScanProfileType(profileName, profileType) = False Then
-                                    MsgBox("Unable to retrive profile type for " & ReportHelpers.Quotes(profileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, GStr_MsgCap)
+                                    MsgBox("Unable to retrive profile type for " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(profileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, GStr_MsgCap)
                                     Exit Sub
                                 End If
 
@@ -152,7 +152,7 @@ AddReportNode:
                                     profileName = GetItemString(cboScanProfiles, cboScanProfiles.SelectedIndex)
 
                                     If ReportHelpers.GetScanProfileType(profileName, profileType) = False Then
-                                        MsgBox("Unable to retrive profile type for " & ReportHelpers.Quotes(profileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, GStr_MsgCap)
+                                        MsgBox("Unable to retrive profile type for " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(profileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, GStr_MsgCap)
                                         Exit Sub
                                     End If
 
@@ -179,7 +179,7 @@ AddReportNode:
                                         profileName = GetItemString(cboScanProfiles, cboScanProfiles.SelectedIndex)
 
                                         If ReportHelpers.GetScanProfileType(profileName, profileType) = False Then
-                                            MsgBox("Unable to retrive profile type for " & ReportHelpers.Quotes(profileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, GStr_MsgCap)
+                                            MsgBox("Unable to retrive profile type for " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(profileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, GStr_MsgCap)
                                             Exit Sub
                                         End If
 
@@ -250,7 +250,7 @@ AddReportNode:
                                         profileName = GetItemString(cboScanProfiles, cboScanProfiles.SelectedIndex)
 
                                         If ReportHelpers.GetScanProfileType(profileName, profileType) = False Then
-                                            MsgBox("Unable to retrive profile type for " & ReportHelpers.Quotes(profileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, GStr_MsgCap)
+                                            MsgBox("Unable to retrive profile type for " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(profileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, GStr_MsgCap)
                                             Exit Sub
                                         End If
 

@@ -55,7 +55,7 @@ Partial Friend Class frmEnterpriseWithShares
                     ' Old rows for this tab are deleted only when the tab is processed. A skipped
                     ' trust tab keeps its earlier schedule, and no new rows are added for it
                     ' below. 128 is ADO's adExecuteNoRecords, so the delete returns no recordset.
-                    retRS.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & sCurTName & "tblSchedules] where [STab] = " & ReportHelpers.Quotes(sTab), , CShort(128))
+                    retRS.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & sCurTName & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTab), , CShort(128))
                 End If
                 ' The host input option is saved for every tab, including a trust tab that was
                 ' skipped above.
@@ -83,7 +83,7 @@ Partial Friend Class frmEnterpriseWithShares
                         If (bProcess = True) Then
                             ' Empty names and the "No Servers/Workstations found" placeholder node
                             ' are skipped. The placeholder match ignores case.
-                            If (Not ReportHelpers.ISEmpty(sSrcName)) And (sSrcName.ToLower <> "No Servers/Workstations found".ToLower) Then
+                            If (Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(sSrcName)) And (sSrcName.ToLower <> "No Servers/Workstations found".ToLower) Then
                                 objSrcRs.AddNew()
                                 If (useHostInput = True) Then
                                     objSrcRs("Src Name") = sSrcName
@@ -141,7 +141,7 @@ Partial Friend Class frmEnterpriseWithShares
         If bConnOpen Then
             For i = 0 To CShort(reportNodes.Nodes.Count - 1)
                 sTab = CStr(reportNodes.Nodes(i).Name)
-                retRS.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & sCurTName & "tblSchedules] where [STab] = " & ReportHelpers.Quotes(sTab), , CShort(128))
+                retRS.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & sCurTName & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTab), , CShort(128))
                 Call ReportHelpers.SaveReportHostInputOption(sTab, Nothing, True, hostSource, hostInputValue, listType)
 
                 If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mADConnectionMGR.DBEngine.MSAccess Then
@@ -153,7 +153,7 @@ Partial Friend Class frmEnterpriseWithShares
                 If bRsOpen Then
                     For j = 0 To serverNodes.Nodes.Count - 1
                         sNodeName = serverNodes.Nodes(j).Name
-                        If (Not ReportHelpers.ISEmpty(sNodeName)) And (sNodeName.ToLower <> "No Servers/Workstations found".ToLower) Then
+                        If (Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(sNodeName)) And (sNodeName.ToLower <> "No Servers/Workstations found".ToLower) Then
                             objSrcRs.AddNew()
                             If (useHostInput = True) Then
                                 objSrcRs("Src Name") = sNodeName

@@ -88,15 +88,15 @@ Partial Friend Class frmEnterpriseWithShares
                         ' Profile nodes hold servers two levels down, and the lookup uses each
                         ' node's Name (its key), not its Text.
                         For Each ObjSubSubNode1 In objSubNode.Nodes
-                            ReportHelpers.GetComputerDomainName(ObjSubSubNode1.Name, Nothing, Nothing, True, Me.Handle.ToInt32(), "", "", Nothing)
+                            NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(ObjSubSubNode1.Name, Nothing, Nothing, True, Me.Handle.ToInt32(), "", "", Nothing)
                         Next
                     Next
                 ElseIf tvwNode.Tag = "domainname" Then
                     For Each objSubNode In tvwNode.Nodes
-                        ReportHelpers.GetComputerDomainName(objSubNode.Name, Nothing, Nothing, True, Me.Handle.ToInt32(), "", "", Nothing)
+                        NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(objSubNode.Name, Nothing, Nothing, True, Me.Handle.ToInt32(), "", "", Nothing)
                     Next
                 Else
-                    ReportHelpers.GetComputerDomainName(tvwNode.Name, Nothing, Nothing, True, Me.Handle.ToInt32(), "", "", Nothing)
+                    NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(tvwNode.Name, Nothing, Nothing, True, Me.Handle.ToInt32(), "", "", Nothing)
                 End If
             End If
 
@@ -118,7 +118,7 @@ Partial Friend Class frmEnterpriseWithShares
                     Application.DoEvents()
                     MainForm.msg.Text = ""
                 Else
-                    ReportHelpers.GetComputerDomainName(tvwNode.Name, Nothing, Nothing, True, Me.Handle.ToInt32(), "", "", Nothing)
+                    NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(tvwNode.Name, Nothing, Nothing, True, Me.Handle.ToInt32(), "", "", Nothing)
                 End If
             End If
         End If

@@ -67,7 +67,7 @@ Partial Friend Class frmEnterpriseWithShares
 
             ' For the file database sDBTableName stays empty, so the table name is just the
             ' GetSQLTablesName() result followed by "tblSchedules".
-            sSQLString = "Select * from [" & ADConnectionManager.GetSQLTablesName() & sDBTableName & "tblSchedules] where [STab] = " & ReportHelpers.Quotes(scheduleName)
+            sSQLString = "Select * from [" & ADConnectionManager.GetSQLTablesName() & sDBTableName & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(scheduleName)
 
             If ADConnectionManager.BackEndDatabase = 0 Then
                 rsObject = VB.CreateObject("ADODB.Recordset") : bResultOfRS = ReportHelpers.OpenRecordSet(rsObject, sSQLString, cnObject, ReportHelpers.CursorTypes.adOpenDynamic, ReportHelpers.LockTypes.adLockPessimistic)
@@ -92,9 +92,9 @@ Partial Friend Class frmEnterpriseWithShares
 
                                     If ADConnectionManager.BackEndDatabase = 0 Then
                                         rsObjectToSummaryDomainHosts = VB.CreateObject("ADODB.Recordset")
-                                        bResultOfRSM = ReportHelpers.OpenRecordSet(rsObjectToSummaryDomainHosts, "Select [Domain Name], [Host Name] from tblDomainSummaryHostsList where [Domain Name] = " & ReportHelpers.Quotes(rsObject("Src Name").value), cnObject, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
+                                        bResultOfRSM = ReportHelpers.OpenRecordSet(rsObjectToSummaryDomainHosts, "Select [Domain Name], [Host Name] from tblDomainSummaryHostsList where [Domain Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(rsObject("Src Name").value), cnObject, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
                                     Else
-                                        bResultOfRSM = mGlob.OpenRecordsetEx(cnObject, rsObjectToSummaryDomainHosts, "Select [Domain Name], [Host Name] from [" & ADConnectionManager.GetSQLTablesName() & sDBTableName & "tblDomainSummaryHostsList] where [Domain Name] = " & ReportHelpers.Quotes(rsObject("Src Name").value))
+                                        bResultOfRSM = mGlob.OpenRecordsetEx(cnObject, rsObjectToSummaryDomainHosts, "Select [Domain Name], [Host Name] from [" & ADConnectionManager.GetSQLTablesName() & sDBTableName & "tblDomainSummaryHostsList] where [Domain Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(rsObject("Src Name").value))
                                     End If
 
                                     If bResultOfRSM = True Then
@@ -203,7 +203,7 @@ Partial Friend Class frmEnterpriseWithShares
 
         If bResultCL Then
 
-            sSQLString = "Select * from [" & ADConnectionManager.GetSQLTablesName() & sDBTableName & "tblSchedules] where [STab] = " & ReportHelpers.Quotes(scheduleName)
+            sSQLString = "Select * from [" & ADConnectionManager.GetSQLTablesName() & sDBTableName & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(scheduleName)
 
             If ADConnectionManager.BackEndDatabase = 0 Then
                 rsObject = VB.CreateObject("ADODB.Recordset") : bResultOfRS = ReportHelpers.OpenRecordSet(rsObject, sSQLString, cnObject, ReportHelpers.CursorTypes.adOpenDynamic, ReportHelpers.LockTypes.adLockPessimistic)

@@ -20,10 +20,10 @@ Partial Friend Class frmEnterpriseWithShares
         Dim bRstOpend As Boolean = False
         Dim strTempReportName As String = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabase.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             conNew = CreateObject("ADODB.Connection")
             bConOpend = OpenConnection(conNew, GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabase.MicrosoftSQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             bConOpend = OpenDBConnectionEx(conNew, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             strTempReportName = GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
@@ -38,12 +38,12 @@ Partial Friend Class frmEnterpriseWithShares
                 ' adding duplicates.
                 conNew.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTempReportName + "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(strReportName) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , CShort(128))
 
-                If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabase.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rstNew = CreateObject("ADODB.Recordset")
                     ' "where 1=2" returns no rows. The recordset is opened only to get the table's
                     ' columns for AddNew, so no existing rows are read.
                     bRstOpend = OpenRecordSet(rstNew, "Select * from tblHostsListForObjectEnum where 1=2", conNew, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabase.MicrosoftSQLServer Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     bRstOpend = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(conNew, rstNew, "Select * from [" & ADConnectionManager.GetSQLTablesName() & strTempReportName + "tblHostsListForObjectEnum] where 1=2")
                 End If
 
@@ -60,14 +60,14 @@ Partial Friend Class frmEnterpriseWithShares
                         rstNew.Update()
                     Next
 
-                    If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabase.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rstNew, True)
                     Else
                         CloseRecordsetEx(rstNew)
                     End If
                 End If
             Next
-            If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(conNew)
             Else
                 CloseDBConnectionEx(conNew)
@@ -140,7 +140,7 @@ l1:
         Dim strTempReportName As String = String.Empty
         Dim strNodeName As String
         Try
-            If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 conNew = CreateObject("ADODB.Connection")
                 ' With Access, strTempReportName stays empty, so the table names below fall back
                 ' to the prefix from GetSQLTablesName alone.
@@ -149,7 +149,7 @@ l1:
                 Else
                     bConOpend = OpenConnection(conNew, GObj_DataHandler.DbName("Power Search"))
                 End If
-            ElseIf ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabase.MicrosoftSQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If Not gobjReportInfo.IsSearchReport Then
                     bConOpend = OpenDBConnectionEx(conNew, GObj_DataHandler.SingleSQLDbName("Reports"))
                     strTempReportName = GObj_DataHandler.GetTableResName("Reports")
@@ -169,10 +169,10 @@ l1:
                     conNew.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTempReportName & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , CShort(128))
                 End If
 
-                If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabase.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rstNew = CreateObject("ADODB.Recordset")
                     bRstOpend = OpenRecordSet(rstNew, "Select * from [" & ADConnectionManager.GetSQLTablesName() & strTempReportName & "tblHostsListForObjectEnum] where 1=2", conNew, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabase.MicrosoftSQLServer Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     bRstOpend = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(conNew, rstNew, "Select * from [" & ADConnectionManager.GetSQLTablesName() & strTempReportName & "tblHostsListForObjectEnum] where 1=2")
                 End If
 
@@ -193,13 +193,13 @@ l1:
                         rstNew.Update()
                     Next
 
-                    If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabase.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rstNew, True)
                     Else
                         CloseRecordsetEx(rstNew)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabase.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(conNew)
                 Else
                     CloseDBConnectionEx(conNew)
@@ -225,14 +225,14 @@ l1:
         Dim bRstOpend As Boolean = False
         Dim strHostName As String, strReportName As String
         Dim strTempReportName As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabase.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             conNew = CreateObject("ADODB.Connection")
             If Not gobjReportInfo.IsSearchReport Then
                 bConOpend = OpenConnection(conNew, GObj_DataHandler.DbName("Reports"))
             Else
                 bConOpend = OpenConnection(conNew, GObj_DataHandler.DbName("Power Search"))
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabase.MicrosoftSQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If Not gobjReportInfo.IsSearchReport Then
                 bConOpend = OpenDBConnectionEx(conNew, GObj_DataHandler.SingleSQLDbName("Reports"))
                 strTempReportName = GObj_DataHandler.GetTableResName("Reports")
@@ -252,10 +252,10 @@ l1:
                 conNew.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTempReportName & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , CShort(128))
             End If
 
-            If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rstNew = CreateObject("ADODB.Recordset")
                 bRstOpend = OpenRecordSet(rstNew, "Select * from tblHostsListForObjectEnum where 1=2", conNew, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
-            ElseIf ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabase.MicrosoftSQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 bRstOpend = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(conNew, rstNew, "Select * from [" & ADConnectionManager.GetSQLTablesName() & strTempReportName & "tblHostsListForObjectEnum] where 1=2")
             End If
 
@@ -274,13 +274,13 @@ l1:
                     rstNew.Update()
                 Next
 
-                If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabase.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(rstNew, True)
                 Else
                     CloseRecordsetEx(rstNew)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(conNew)
             Else
                 CloseDBConnectionEx(conNew)

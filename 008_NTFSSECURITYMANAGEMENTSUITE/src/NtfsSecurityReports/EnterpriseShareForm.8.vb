@@ -24,7 +24,7 @@ Partial Friend Class frmEnterpriseWithShares
         strResourceName = String.Empty
         Cursor.Current = Cursors.WaitCursor
         LockWindowUpdate(Me.Handle.ToInt32)
-        If ADConnectionManager.BackEndDatabase = Databases.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             DBCon = CreateObject("ADODB.Connection")
             blnOK = OpenConnection(DBCon, GObj_DataHandler.DbName("Power Search"))
         Else
@@ -34,7 +34,7 @@ Partial Friend Class frmEnterpriseWithShares
         If blnOK Then
             ' For Access, strResourceName stays empty, so only the table-name prefix is used.
             strSQL = "Select * from [" & ADConnectionManager.GetSQLTablesName() & strResourceName & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName)
-            If ADConnectionManager.BackEndDatabase = Databases.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rs = CreateObject("ADODB.Recordset")
                 blnRsOK = OpenRecordSet(rs, strSQL, DBCon, CursorTypes.adOpenDynamic, LockTypes.adLockPessimistic)
             Else
@@ -82,14 +82,14 @@ Partial Friend Class frmEnterpriseWithShares
 
                     End While
                 End If
-                If ADConnectionManager.BackEndDatabase = Databases.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     blnRsOK = True
                     CloseRecordset(rs, blnRsOK)
                 Else
                     CloseRecordsetEx(rs)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = Databases.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(DBCon)
             Else
                 CloseDBConnectionEx(DBCon)
@@ -406,7 +406,7 @@ Err_Routine:
             ' A normal load collects only when some host has no status row for the task. A refresh
             ' always collects again.
             If Not blnIsRefresh Then
-                blnEnumStatus = AnyHostMissingStatus(pstrselectedServers, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = Databases.Access, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator"))
+                blnEnumStatus = AnyHostMissingStatus(pstrselectedServers, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator"))
 
                 If blnEnumStatus Then
                     PromptCredentialsAndCollect(pstrselectedServers, blnIsRefresh)
@@ -417,7 +417,7 @@ Err_Routine:
 
             ' Shares are loaded even when the credential prompt was cancelled, so the tree shows
             ' whatever data was stored earlier.
-            LoadShares(pstrselectedServers, ReferenceNode, IIf(ADConnectionManager.BackEndDatabase = Databases.Access, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator"), True, ISProfile)
+            LoadShares(pstrselectedServers, ReferenceNode, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator"), True, ISProfile)
 
             ' OK stays disabled until at least one shared folder is selected.
             cmdOK.Enabled = IsAnySharedFolderSelectedInTreeview(tvwEnterprise)
@@ -434,7 +434,7 @@ Err_Routine:
         ' "Enumeration-Shares". Without a "-", InStr returns 0 and the whole name is kept.
         Dim strTab As String = Mid(TaskName, (InStr(TaskName, "-") + 1))
         If Computers.Count > 0 Then
-            If ADConnectionManager.BackEndDatabase = Databases.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' Access tables take no resource prefix, so the prefix is dropped for that
                 ' backend.
                 strTableRes = String.Empty
@@ -525,9 +525,9 @@ Err_Routine:
             Next
             ' The Enumerator schema is checked for the active backend before any collection writes
             ' to it.
-            If ADConnectionManager.BackEndDatabase = Databases.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = Databases.SQLDB Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
             objEnumerator.CollectFolderWithDictionary(lstCredentials, blnIsRefresh)

@@ -99,7 +99,7 @@ Partial Friend Class frmEnterpriseWithShares
                             ' becomes "SRV01" before "\\" is put in front of it.
                             strSImpleServerName = Mid(strSImpleServerName, InStr(strSImpleServerName, "\") + 1)
                         End If
-                        strServerNames = strServerNames & ReportHelpers.Quotes("\\" & strSImpleServerName) & ","
+                        strServerNames = strServerNames & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strSImpleServerName) & ","
                     Next
                 End If
             End If
@@ -115,7 +115,7 @@ Partial Friend Class frmEnterpriseWithShares
                 ' The share collection is rebuilt only when there is at least one server to query.
                 colSharedFoldersInfo = New Collection
 
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabases.Access Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objConnection = CreateObject("ADODB.Connection")
                     If ReportHelpers.OpenConnection(objConnection, strDBPasssword) Then
                         objRecordset = CreateObject("ADODB.Recordset")
@@ -137,7 +137,7 @@ Partial Friend Class frmEnterpriseWithShares
                         ' The connection is closed whether or not the recordset opened.
                         ReportHelpers.CloseConnection(objConnection)
                     End If
-                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabases.SQL Then
+                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                     If ReportHelpers.OpenDBConnectionEx(objConnection, strDBPasssword) Then
 
@@ -481,7 +481,7 @@ Partial Friend Class frmEnterpriseWithShares
             objUserProfileInfoObject.ErrorLogFile = NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
             objUserProfileInfoObject.AppPath = NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("", False)
 
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabases.Access Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' On Access the database path is a file beside the application. On SQL Server it
                 ' is the configured database name.
                 objUserProfileInfoObject.DatabasePath = System.IO.Path.Combine(NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("", False), "SavedShareProfile.dat")

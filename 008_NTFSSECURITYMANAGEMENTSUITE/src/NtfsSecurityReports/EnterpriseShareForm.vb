@@ -45,7 +45,7 @@ Partial Friend Class frmEnterpriseWithShares
 
                 ' Deleting before inserting leaves at most one schedule row per tab. 128 is ADO's
                 ' adExecuteNoRecords, so no recordset is built for the delete.
-                ODBCcnnTemp.Execute("Delete from tblSchedules where [STab] = " & ReportHelpers.Quotes(tabName), , 128S)
+                ODBCcnnTemp.Execute("Delete from tblSchedules where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(tabName), , 128S)
 
                 ReportHelpers.SetReportHostInputOption(tabName, Nothing, True, hostInputOption, sourceName, listType)
 
@@ -91,7 +91,7 @@ L1:
         For nodeIndex As Short = 0 To reportsTree.Nodes.Count - 1
             Dim reportNode As Object = reportsTree.Nodes(nodeIndex)
             If reportNode.text = "Domains-Trust" Then
-                MsgBox("A Scan Profile cannot be applied to " & ReportHelpers.Quotes(reportsTree.Nodes(nodeIndex).Text) & " report.", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
+                MsgBox("A Scan Profile cannot be applied to " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(reportsTree.Nodes(nodeIndex).Text) & " report.", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
 
                 isValid = False
             End If
@@ -324,7 +324,7 @@ L1:
         End If
         If isConnected Then
             ' This delete runs whenever the connection opened, whether or not the recordset did.
-            connection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & tablePrefix & "tblDomainSummaryHostsList] where [Domain Name] = " & ReportHelpers.Quotes(domainName), , 128S)
+            connection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & tablePrefix & "tblDomainSummaryHostsList] where [Domain Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(domainName), , 128S)
             If isRecordsetOpen Then
                 ' Consumes hostNames from index 1, since Collection is 1-based. The caller's
                 ' collection is empty afterwards.

@@ -173,7 +173,7 @@ Friend Class EventsReportForm
             eventReports = New NTFSChangeAuditorDataCom.EventsReports()
             objQuickFilter = New QuickFilterBuilder
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.Database.JET Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mstrFilterTableName = "NTFS_Saved_Filters"
             Else
                 If String.Equals(SQLDatabase, mGlob.NTFS_AUDITOR, StringComparison.InvariantCultureIgnoreCase) Then
@@ -203,7 +203,7 @@ Friend Class EventsReportForm
                     End If
 
 
-                    If ADConnectionManager.BackEndDatabase = ADConnectionManager.Database.JET Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         If OpenOLEDBConnection(objOleDBConnection, CurrentDatabase) Then
                             FillGridEx(objOleDBConnection, Me.grdReportData, mvarSQLExportQuery)
                         End If
@@ -405,7 +405,7 @@ Friend Class EventsReportForm
                     .QuickFilterOperator = cboOperator.Text
 
                     If blnValueDateTime = True Then
-                        If ADConnectionManager.BackEndDatabase = ADConnectionManager.Database.JET Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             Dim dblDateTime As DateTime = CDate(txtValue.Text.Trim())
                             .QuickFilterCondition = "#" & dblDateTime.ToString("yyyy-MM-dd hh:mm:ss tt") & "#"
                         Else
@@ -433,7 +433,7 @@ Friend Class EventsReportForm
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.Database.JET Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If blnValueDateTime = True Then strFilterCriteria = strFilterCriteria.Replace("'", " ")
 
                     GetTableNameForReports(reportChangeSelectionInfo.EventID, strSourceTable, strTargetTable)
@@ -722,7 +722,7 @@ Friend Class EventsReportForm
             If Me.cboAdvancedFilters.Items.Count > 0 Then
                 If Me.cboAdvancedFilters.SelectedIndex > 0 Then
                     Me.Cursor = Cursors.WaitCursor
-                    If ADConnectionManager.BackEndDatabase = ADConnectionManager.Database.JET Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         If OpenOLEDBConnection(objOleDBConnection, CurrentDatabase) Then
 
                             Me.grdReportData.DataSource = Nothing
@@ -803,7 +803,7 @@ Friend Class EventsReportForm
                             SetStatusTextsOnChangeReportsFooter(Nothing, Me.objSavedFilter)
 
                         End If
-                    ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.Database.SQLEXPRESS Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         'Connecting to either the auditor database or a custom audit database
                         If OpenSQLConnectionEx(SQLDatabase, objSqlConnection, "", "") Then
                             Me.grdReportData.DataSource = Nothing
@@ -936,14 +936,14 @@ Friend Class EventsReportForm
 
         If Not String.IsNullOrEmpty(strExportQuery) Then
             If String.Compare(strAction, "Export", True) = 0 OrElse String.Compare(strAction, "mnuExport", True) = 0 Then
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.Database.JET Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ShowExportViewerEx(mvarSQLExportQuery, NTFSSecurityManagementSuiteCommon.mVariables.ReportViewerShowTypeEnum.ShowExportDialog, _strReportsName, strReportsInfo, CurrentDatabase, Me.grdReportData.ColumnCount, "")
                 Else
                     ShowExportViewer(mvarSQLExportQuery, NTFSSecurityManagementSuiteCommon.mVariables.ReportViewerShowTypeEnum.ShowExportDialog, _strReportsName, strReportsInfo, SQLDatabase, m_strSQLServerName, m_strUserName, m_strPassword, m_objAuthenticationMode, Me.grdReportData.ColumnCount, "")
                 End If
 
             ElseIf String.Compare(strAction, "email", True) = 0 OrElse String.Compare(strAction, "mnuEmail", True) = 0 Then
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.Database.JET Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ShowEmailDialogEx(_strReportsName, strReportsInfo, mvarSQLExportQuery, True, CurrentDatabase)
                 Else
                     ShowEmailDialog(_strReportsName, strReportsInfo, mvarSQLExportQuery, True, SQLDatabase, m_strSQLServerName, m_strUserName, m_strPassword, m_objAuthenticationMode)
@@ -1044,7 +1044,7 @@ Friend Class EventsReportForm
 
         dtChangemade = CDate(strModifiedOn.ToString(System.Globalization.CultureInfo.InvariantCulture))
         Try
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.Database.JET Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 If OpenOLEDBConnection(objOleDBConnection, CurrentDatabase) Then
                     If ReportID = AuditReportType.SharesAccess Or ReportID = AuditReportType.SharesAdded Or ReportID = AuditReportType.SharesDeleted Or ReportID = AuditReportType.SharesModified Or ReportID = AuditReportType.ShareAllChanges Then
                         strTableName = "NTFS_Share_Events_Dumps"
@@ -1285,7 +1285,7 @@ Friend Class EventsReportForm
 
         Select Case EventID
             Case "4670"
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.Database.JET Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     SourceTable = "NTFS_Listener_Change_Events"
                     TargetTable = "NTFS_Change_Events_Dumps"
                 Else
@@ -1301,7 +1301,7 @@ Friend Class EventsReportForm
                 End If
 
             Case "4663"
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.Database.JET Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     SourceTable = "NTFS_Listener_File_Events"
                     TargetTable = "NTFS_File_Events_Dumps"
 
@@ -1319,7 +1319,7 @@ Friend Class EventsReportForm
 
 
             Case Else
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.Database.JET Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     SourceTable = "NTFS_Listener_Share_Events"
                     TargetTable = "NTFS_Share_Events_Dumps"
                 Else
@@ -1432,7 +1432,7 @@ Friend Class EventsReportForm
 
         Select Case EventID
             Case "4670"
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.Database.JET Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportTable = "NTFS_Change_Events_Dumps"
                 Else
                     If blnIsConToAuditorDb = True Then
@@ -1443,7 +1443,7 @@ Friend Class EventsReportForm
                 End If
 
             Case "4663"
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.Database.JET Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportTable = "NTFS_File_Events_Dumps"
                 Else
                     If blnIsConToAuditorDb = True Then
@@ -1454,7 +1454,7 @@ Friend Class EventsReportForm
                 End If
 
             Case Else
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.Database.JET Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportTable = "NTFS_Share_Events_Dumps"
                 Else
                     If blnIsConToAuditorDb = True Then

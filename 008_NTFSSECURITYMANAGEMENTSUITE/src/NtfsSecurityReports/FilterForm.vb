@@ -66,21 +66,21 @@ Friend Class FilterForm
                 Select Case GetItemData(cbField, cbField.SelectedIndex)
 
                     Case 202
-                        sCondition = sCondition & ReportHelpers.Quotes(cbValues.Text)
+                        sCondition = sCondition & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(cbValues.Text)
                     Case 7
                         sCondition = sCondition & "#" & cbValues.Text & "#"
                     Case Else
-                        sCondition = sCondition & ReportHelpers.Quotes(cbValues.Text)
+                        sCondition = sCondition & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(cbValues.Text)
                 End Select
 
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                 Select Case GetItemData(cbField, cbField.SelectedIndex)
                     Case 200
-                        sCondition = sCondition & ReportHelpers.Quotes(cbValues.Text)
+                        sCondition = sCondition & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(cbValues.Text)
                     Case 7
                         sCondition = sCondition & "#" & cbValues.Text & "#"
                     Case Else
-                        sCondition = sCondition & ReportHelpers.Quotes(cbValues.Text)
+                        sCondition = sCondition & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(cbValues.Text)
                 End Select
             End If
 
@@ -430,9 +430,9 @@ ErrorHandler:
 
             If bRetVal Then
 
-                sQuery = "Select * from [" & ADConnectionManager.GetSQLTablesName() & tabresname & "tblFilter] Where RLevel=" & ReportHelpers.Quotes(mStrLevel) & " And STab=" & ReportHelpers.Quotes(mStrTab)
-                sQuery = sQuery & IIf(Len(mStrDNSDom) = 0, "", " And [Domain Name]=" & ReportHelpers.Quotes(mStrDNSDom))
-                sQuery = sQuery & IIf(Len(mStrHost) = 0, "", " And [Host Name]=" & ReportHelpers.Quotes(mStrHost)) & " Order By Sno"
+                sQuery = "Select * from [" & ADConnectionManager.GetSQLTablesName() & tabresname & "tblFilter] Where RLevel=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mStrLevel) & " And STab=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mStrTab)
+                sQuery = sQuery & IIf(Len(mStrDNSDom) = 0, "", " And [Domain Name]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mStrDNSDom))
+                sQuery = sQuery & IIf(Len(mStrHost) = 0, "", " And [Host Name]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mStrHost)) & " Order By Sno"
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     bPid = ReportHelpers.OpenRecordSet(mRs2, sQuery, mCon2, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
@@ -725,11 +725,11 @@ ErrorHandler:
         If ADConnectionManager.BackEndDatabase = 0 Then
             '----Delete Old Condition from the database
             Call ReportHelpers.OpenConnection(mCon, GObj_DataHandler.DbName("Filter"))
-            Call ReportHelpers.OpenRecordSet(mRs, "Select * from tblFilter Where RLevel=" & ReportHelpers.Quotes(mStrLevel) & " And STab=" & ReportHelpers.Quotes(mStrTab) & " And [Domain Name]=" & ReportHelpers.Quotes(mStrDNSDom) & IIf(Len(mStrHost) = 0, "", " And [Host Name]=" & ReportHelpers.Quotes(mStrHost)) & " Order By Sno", mCon, ReportHelpers.CursorTypes.adOpenDynamic, ReportHelpers.LockTypes.adLockPessimistic)
+            Call ReportHelpers.OpenRecordSet(mRs, "Select * from tblFilter Where RLevel=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mStrLevel) & " And STab=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mStrTab) & " And [Domain Name]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mStrDNSDom) & IIf(Len(mStrHost) = 0, "", " And [Host Name]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mStrHost)) & " Order By Sno", mCon, ReportHelpers.CursorTypes.adOpenDynamic, ReportHelpers.LockTypes.adLockPessimistic)
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
             If ReportHelpers.OpenDBConnectionEx(mCon, GObj_DataHandler.SingleSQLDbName("Filter")) Then
                 tableresname = GObj_DataHandler.GetTableResName("Filter")
-                OpenRecordsetEx(mCon, mRs, "Select * from [" & ADConnectionManager.GetSQLTablesName() & tableresname & "tblFilter] Where RLevel=" & ReportHelpers.Quotes(mStrLevel) & " And STab=" & ReportHelpers.Quotes(mStrTab) & " And [Domain Name]=" & ReportHelpers.Quotes(mStrDNSDom) & IIf(Len(mStrHost) = 0, "", " And [Host Name]=" & ReportHelpers.Quotes(mStrHost)) & " Order By Sno")
+                OpenRecordsetEx(mCon, mRs, "Select * from [" & ADConnectionManager.GetSQLTablesName() & tableresname & "tblFilter] Where RLevel=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mStrLevel) & " And STab=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mStrTab) & " And [Domain Name]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mStrDNSDom) & IIf(Len(mStrHost) = 0, "", " And [Host Name]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mStrHost)) & " Order By Sno")
             End If
         End If
 

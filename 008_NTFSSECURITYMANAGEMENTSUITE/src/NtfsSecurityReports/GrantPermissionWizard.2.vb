@@ -18,12 +18,12 @@ Partial Friend Class GrantPermissionWizard
         Dim objConnection, objRecordSet As Object
         objConnection = Nothing
         objRecordSet = Nothing
-        Call ReportHelpers.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+        Call ReportHelpers.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
         If ReportHelpers.OpenDBConnectionEx(objConnection, strDBName) Then
             If mGlob.OpenRecordsetEx(objConnection, objRecordSet, "Select * from [PowerSearchtblAccountsList] where 1=2") Then
                 For i = 0 To objListView.Items.Count - 1
                     objRecordSet.AddNew()
-                    If Not (ReportHelpers.ISEmpty(Trim(strTaskName))) Then objRecordSet("TaskName").Value = strTaskName
+                    If Not (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(strTaskName))) Then objRecordSet("TaskName").Value = strTaskName
                     Dim serverName As String = String.Empty
                     serverName = objListView.Items(i).SubItems(1).Tag
                     If Not String.IsNullOrEmpty(serverName) Then
@@ -59,20 +59,20 @@ Partial Friend Class GrantPermissionWizard
         objRecordSet = Nothing
         bResult = False
         Dim bopen As Boolean = False
-        If ADConnectionManager.BackEndDatabase = BackEndTypes.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' Clearing the task's rows first makes a save replace that task's account list rather
             ' than append to it.
-            Call ReportHelpers.DeleteTableRows("tblGrantAccountsList", strDBName, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+            Call ReportHelpers.DeleteTableRows("tblGrantAccountsList", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             ' The Access helper opens a connection object created here, while the SQL Server
             ' helper fills objConnection through its ByRef argument.
             objConnection = CreateObject("ADODB.Connection")
             bResult = ReportHelpers.OpenConnection(objConnection, strDBName)
         Else
-            Call ReportHelpers.ZapSQLTable("[PermissionManagertblGrantAccountsList]", strDBName, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+            Call ReportHelpers.ZapSQLTable("[PermissionManagertblGrantAccountsList]", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             bResult = ReportHelpers.OpenDBConnectionEx(objConnection, strDBName)
         End If
         If bResult Then
-            If ADConnectionManager.BackEndDatabase = BackEndTypes.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objRecordSet = CreateObject("ADODB.Recordset")
                 ' The 1=2 filter opens the table with its columns but no rows, so the recordset
                 ' serves only as a target for AddNew.
@@ -88,11 +88,11 @@ Partial Friend Class GrantPermissionWizard
                     If objListView.Rows(i).Cells(0).Value = "Click here to add user or group accounts" Then Continue For
                     objRecordSet.AddNew()
                     ' A blank task name leaves TaskName at the column's default.
-                    If Not (ReportHelpers.ISEmpty(Trim(strTaskName))) Then objRecordSet("TaskName").Value = strTaskName
+                    If Not (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(strTaskName))) Then objRecordSet("TaskName").Value = strTaskName
                     ' strHostName is ByVal, so this fills only the local copy. Once set from the
                     ' first saved row's Tag, it stays non-empty and every later row reuses it. For
                     ' example, rows tagged SRV1 and SRV2 are both stored with SRV1.
-                    If ReportHelpers.ISEmpty(strHostName) Then
+                    If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strHostName) Then
                         strHostName = objListView.Rows(i).Tag
                     End If
                     objRecordSet("ServerName").Value = strHostName
@@ -100,27 +100,27 @@ Partial Friend Class GrantPermissionWizard
                     objRecordSet("ReportID").Value = strReportID
                     objRecordSet.Update()
                 Next i
-                If ADConnectionManager.BackEndDatabase = BackEndTypes.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Dim bIsAddOption As Boolean = True
                     Call ReportHelpers.CloseRecordset(objRecordSet, bIsAddOption)
                 Else
                     Call ReportHelpers.CloseRecordsetEx(objRecordSet)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = BackEndTypes.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call ReportHelpers.CloseConnection(objConnection)
             Else
                 Call ReportHelpers.CloseDBConnectionEx(objConnection)
             End If
         End If
         ' These closes run on every path, including when the connection or recordset never opened.
-        If ADConnectionManager.BackEndDatabase = BackEndTypes.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Dim bIsAddOption As Boolean = True
             Call ReportHelpers.CloseRecordset(objRecordSet, bIsAddOption)
         Else
             Call ReportHelpers.CloseRecordsetEx(objRecordSet)
         End If
-        If ADConnectionManager.BackEndDatabase = BackEndTypes.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Call ReportHelpers.CloseConnection(objConnection)
         Else
             Call ReportHelpers.CloseDBConnectionEx(objConnection)
@@ -141,15 +141,15 @@ Partial Friend Class GrantPermissionWizard
         objRecordSet = Nothing
         Dim strQuery As String = String.Empty
         Try
-            Call ReportHelpers.ZapSQLTable("[PermissionManagertblGrantAccountsList]", strDBName, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+            Call ReportHelpers.ZapSQLTable("[PermissionManagertblGrantAccountsList]", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             If ReportHelpers.OpenDBConnectionEx(objConnection, strDBName) Then
 
                 If mGlob.OpenRecordsetEx(objConnection, objRecordSet, "Select * from [PermissionManagertblGrantAccountsList] where 1=2") Then
                     For i = 0 To objListView.Rows.Count - 1
                         If objListView.Rows(i).Cells(0).Value = "Click here to add user or group accounts" Then Continue For
                         objRecordSet.AddNew()
-                        If Not (ReportHelpers.ISEmpty(Trim(strTaskName))) Then objRecordSet("TaskName").Value = strTaskName
-                        If ReportHelpers.ISEmpty(strHostName) Then
+                        If Not (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(strTaskName))) Then objRecordSet("TaskName").Value = strTaskName
+                        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strHostName) Then
                             strHostName = objListView.Rows(i).Tag
                         End If
                         objRecordSet("ServerName").Value = strHostName
@@ -181,7 +181,7 @@ Partial Friend Class GrantPermissionWizard
         Dim objConnection, objRecordSet As Object
         objConnection = Nothing
         objRecordSet = Nothing
-        Call ReportHelpers.DeleteTableRows("tblGrantAccountsList", strDBName, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+        Call ReportHelpers.DeleteTableRows("tblGrantAccountsList", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
         objConnection = CreateObject("ADODB.Connection")
         If ReportHelpers.OpenConnection(objConnection, strDBName) Then
             objRecordSet = CreateObject("ADODB.Recordset")
@@ -189,7 +189,7 @@ Partial Friend Class GrantPermissionWizard
                 For i = 0 To objListView.Rows.Count - 1
                     If objListView.Rows(i).Cells(0).Value = "Click here to add user or group accounts" Then Continue For
                     objRecordSet.AddNew()
-                    If Not (ReportHelpers.ISEmpty(Trim(strTaskName))) Then objRecordSet("TaskName").Value = strTaskName
+                    If Not (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(strTaskName))) Then objRecordSet("TaskName").Value = strTaskName
                     Dim serverName As String = String.Empty
                     ' An empty or missing Tag skips the prefix check below.
                     serverName = objListView.Rows(i).Tag
@@ -220,13 +220,13 @@ Partial Friend Class GrantPermissionWizard
 
         objConnection = Nothing
         objRecordSet = Nothing
-        Call ReportHelpers.ZapSQLTable("[PermissionManagertblGrantAccountsList]", strDBName, "[TaskName] = " & ReportHelpers.Quotes(strTaskName))
+        Call ReportHelpers.ZapSQLTable("[PermissionManagertblGrantAccountsList]", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
         If ReportHelpers.OpenDBConnectionEx(objConnection, strDBName) Then
             If mGlob.OpenRecordsetEx(objConnection, objRecordSet, "Select * from [PermissionManagertblGrantAccountsList] where 1=2") Then
                 For i = 0 To objListView.Rows.Count - 1
                     If objListView.Rows(i).Cells(0).Value = "Click here to add user or group accounts" Then Continue For
                     objRecordSet.AddNew()
-                    If Not (ReportHelpers.ISEmpty(Trim(strTaskName))) Then objRecordSet("TaskName").Value = strTaskName
+                    If Not (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(strTaskName))) Then objRecordSet("TaskName").Value = strTaskName
                     Dim serverName As String = String.Empty
                     serverName = objListView.Rows(i).Tag
                     If Not String.IsNullOrEmpty(serverName) Then
@@ -266,10 +266,10 @@ Partial Friend Class GrantPermissionWizard
         Dim bOpen As Boolean
         bOpen = False
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndTypes.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConnection = CreateObject("ADODB.Connection")
                 bResult = ReportHelpers.OpenConnection(objConnection, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndTypes.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 bResult = ReportHelpers.OpenDBConnectionEx(objConnection, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
 
@@ -279,15 +279,15 @@ Partial Friend Class GrantPermissionWizard
                 Dim strNewHostName As String
                 ' The report name is the task name.
                 strRptName = strTaskName
-                If ADConnectionManager.BackEndDatabase = BackEndTypes.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Only rows for this task and this object type are removed, so hosts saved for
                     ' the task's other object types stay. 128 is ADO's adExecuteNoRecords, which
                     ' tells the provider that no result set is needed.
-                    objConnection.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strTaskName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strEnumObject), , 128S)
+                    objConnection.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObject), , 128S)
                     objRecordSet = CreateObject("ADODB.Recordset")
                     bOpen = ReportHelpers.OpenRecordSet(objRecordSet, "Select * from tblGrantHostsListForObjectEnum where 1=2", objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = BackEndTypes.SQLServer Then
-                    objConnection.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(strTaskName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strEnumObject), , 128S)
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+                    objConnection.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObject), , 128S)
                     bOpen = mGlob.OpenRecordsetEx(objConnection, objRecordSet, "Select * from [PermissionManagertblHostsListForObjectEnum] where 1=2")
                 End If
                 If bOpen Then
@@ -307,13 +307,13 @@ Partial Friend Class GrantPermissionWizard
                         objRecordSet("ProfileName") = strProfileName
                         objRecordSet.Update()
                     Next
-                    If ADConnectionManager.BackEndDatabase = BackEndTypes.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(objRecordSet, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(objRecordSet)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndTypes.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objConnection)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objConnection)

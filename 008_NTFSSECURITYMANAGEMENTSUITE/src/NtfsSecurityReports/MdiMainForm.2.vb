@@ -138,7 +138,7 @@ ErrHandler:
         Me.Refresh()
         ' The pending tab name goes to just one new window and is then cleared, so only the next
         ' window opened uses it.
-        If Not ReportHelpers.ISEmpty(_pendingTabName) Then
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(_pendingTabName) Then
             NewMDIChild.SelectedTabNameFromAP = _pendingTabName
         End If
         NewMDIChild.Show()
@@ -155,7 +155,7 @@ ErrHandler:
     Public Sub MnuNewResources_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs)
 
         Dim NewMDIChild As New ResourcesForm
-        If Not ReportHelpers.ISEmpty(_pendingTabName) Then
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(_pendingTabName) Then
             NewMDIChild.SelectedTabNameFromAP = _pendingTabName
         End If
         Me.Refresh()

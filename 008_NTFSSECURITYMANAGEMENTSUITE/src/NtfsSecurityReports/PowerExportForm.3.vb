@@ -42,7 +42,7 @@ Partial Friend Class PowerExportForm
 
         If (Not ISEmpty(dbPath) And Not ISEmpty(reportId)) Then
 
-            If (ADConnectionManager.BackEndDatabase = adoBackend.atAccess) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 ' Existing rows for this report are deleted before the new ones are written, so
                 ' each save replaces the report's whole set of folder-level rows.
                 DeleteTableRows("[tblFolderPermSpecificLevels]", dbPath, "[ReportID] = " & Quotes(reportId))
@@ -55,7 +55,7 @@ Partial Friend Class PowerExportForm
 
             If (connOpened) Then
 
-                If (ADConnectionManager.BackEndDatabase = adoBackend.atAccess) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     rs = CreateObject("ADODB.Recordset")
                     ' WHERE 1=2 matches no rows. It opens an empty, writable recordset that is
                     ' used only for AddNew.
@@ -112,7 +112,7 @@ Partial Friend Class PowerExportForm
 
                     Next rowIndex
 
-                    If (ADConnectionManager.BackEndDatabase = adoBackend.atAccess) Then
+                    If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                         CloseRecordset(rs, True)
                     Else
                         CloseRecordsetEx(rs)
@@ -120,7 +120,7 @@ Partial Friend Class PowerExportForm
 
                 End If
 
-                If (ADConnectionManager.BackEndDatabase = adoBackend.atAccess) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     CloseConnection(conn)
                 Else
                     CloseDBConnectionEx(conn)
@@ -132,14 +132,14 @@ Partial Friend Class PowerExportForm
 
 ThisExit:
         If Not rs Is Nothing Then
-            If (ADConnectionManager.BackEndDatabase = adoBackend.atAccess) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 CloseRecordset(rs, True)
             Else
                 CloseRecordsetEx(rs)
             End If
         End If
         If Not conn Is Nothing Then
-            If (ADConnectionManager.BackEndDatabase = adoBackend.atAccess) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 CloseConnection(conn)
             Else
                 CloseDBConnectionEx(conn)

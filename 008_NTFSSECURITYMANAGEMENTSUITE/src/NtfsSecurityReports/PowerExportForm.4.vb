@@ -248,7 +248,7 @@ Partial Friend Class PowerExportForm
         End If
         ' The end date is shown only when the flag is set and the stored date is not empty.
         If task.m_blnEndDate Then
-            If Not ReportHelpers.ISEmpty(task.m_strEndDate) Then
+            If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(task.m_strEndDate) Then
                 lblSelected.Text = lblSelected.Text & " and ending " & FormatDateTime(CDate(task.m_strEndDate), DateFormat.GeneralDate)
             End If
         End If

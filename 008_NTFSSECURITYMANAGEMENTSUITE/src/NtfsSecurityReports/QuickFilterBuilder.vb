@@ -130,19 +130,19 @@ Friend Class QuickFilterBuilder
           Case "like", "not like"
             sCriteriaReplaced = Replace(sCriteria, "*", "%")
             sCriteriaReplaced = Replace(sCriteriaReplaced, "?", "_")
-            sWhcls = strName & Space(1) & sOp & ReportHelpers.Quotes(sCriteriaReplaced)
+            sWhcls = strName & Space(1) & sOp & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sCriteriaReplaced)
           Case "starts with"
             sCriteriaReplaced = sCriteria & "%"
-            sWhcls = strName & " like " & ReportHelpers.Quotes(sCriteriaReplaced)
+            sWhcls = strName & " like " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sCriteriaReplaced)
           Case "does not start with"
             sCriteriaReplaced = sCriteria & "%"
-            sWhcls = strName & " not like " & ReportHelpers.Quotes(sCriteriaReplaced)
+            sWhcls = strName & " not like " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sCriteriaReplaced)
           Case "ends with"
-            sWhcls = strName & " like " & ReportHelpers.Quotes("%" & sCriteria)
+            sWhcls = strName & " like " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("%" & sCriteria)
           Case "does not end with"
-            sWhcls = strName & " not like " & ReportHelpers.Quotes("%" & sCriteria)
+            sWhcls = strName & " not like " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("%" & sCriteria)
           Case Else
-            sWhcls = strName & Space(1) & sOp & ReportHelpers.Quotes(sCriteria)
+            sWhcls = strName & Space(1) & sOp & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sCriteria)
         End Select
       Case 11
         ' Boolean fields.
@@ -151,7 +151,7 @@ Friend Class QuickFilterBuilder
         ' Date fields.
         If sOp = "like" OrElse sOp = "not like" Then
           sCriteriaReplaced = Replace(sCriteria, "*", "%")
-          sWhcls = strName & Space(1) & sOp & ReportHelpers.Quotes(sCriteriaReplaced)
+          sWhcls = strName & Space(1) & sOp & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sCriteriaReplaced)
         Else
           If IsDate(sCriteria) Then
             dDte = CDate(sCriteria)
@@ -165,7 +165,7 @@ Friend Class QuickFilterBuilder
 
         If sOp = "like" OrElse sOp = "not like" Then
           sCriteriaReplaced = Replace(sCriteria, "*", "%")
-          sWhcls = strName & Space(1) & sOp & ReportHelpers.Quotes(sCriteriaReplaced)
+          sWhcls = strName & Space(1) & sOp & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sCriteriaReplaced)
 
         Else
           If IsNumeric(sCriteria) Then
@@ -194,7 +194,7 @@ Friend Class QuickFilterBuilder
 
 
     dbformat = "format(" & fieldName & ", 'yyyymmddhhMM') " & op & Space(1)
-    dbformat = dbformat & ReportHelpers.Quotes(funcbody)
+    dbformat = dbformat & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(funcbody)
     formattedresult = dbformat
 
     BuildSQLiteDateString = formattedresult
@@ -346,7 +346,7 @@ Friend Class QuickFilterBuilder
                   200, strOperator, _
                   strSearchCondition)
             Case Else
-              strFilterCriteria = strFieldName & Space(1) & strOperator & ReportHelpers.Quotes(strSearchCondition)
+              strFilterCriteria = strFieldName & Space(1) & strOperator & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strSearchCondition)
           End Select
       End If
 

@@ -111,7 +111,7 @@ EH:
 
         On Error GoTo EH1
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             conFilter = CreateObject("ADODB.Connection")
 
@@ -148,13 +148,13 @@ EH:
 ' objects already closed above.
 EH:
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(rsImport)
         Else
             CloseRecordsetEx(rsImport)
         End If
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(conFilter)
         Else
             CloseDBConnectionEx(conFilter)
@@ -175,7 +175,7 @@ EH1:
         Dim rsImport As Object
 
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             conFilter = CreateObject("ADODB.Connection")
 
@@ -200,13 +200,13 @@ EH1:
         End If
 EH:
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(rsImport)
         Else
             CloseRecordsetEx(rsImport)
         End If
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(conFilter)
         Else
             CloseDBConnectionEx(conFilter)
@@ -248,7 +248,7 @@ EH1:
 
         Dim strresTableName As String = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If blnFromSchedule Then
                 strTableName = "tblDomainScanOption"
                 strDBName = GObj_DataHandler.DbName("TempScheduleInfo")
@@ -285,7 +285,7 @@ EH1:
         End If
 
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             conLoad = CreateObject("ADODB.Connection")
             blnOpenConn = OpenConnection(conLoad, strDBName)
 
@@ -327,13 +327,13 @@ EH1:
                 End If
                 records.Update()
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(records)
                 Else
                     CloseRecordsetEx(records)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(conLoad)
             Else
                 CloseDBConnectionEx(conLoad)
@@ -378,7 +378,7 @@ EH1:
 
         strWhere = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If blnFromSchedule Then
                 strTableName = "tblDomainScanOption"
                 strDBName = GObj_DataHandler.DbName("TempScheduleInfo")
@@ -412,7 +412,7 @@ EH1:
             strWhere = strWhere & " And [Report Name] = " & Quotes(strReport)
         End If
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             conLoad = CreateObject("ADODB.Connection")
 
@@ -443,13 +443,13 @@ EH1:
                     iScanOption = records("Scan Option").Value
                 End If
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(records)
                 Else
                     CloseRecordsetEx(records)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(conLoad)
             Else
                 CloseDBConnectionEx(conLoad)
@@ -461,13 +461,13 @@ EH:
         ' Assigned here so the error path returns whatever was read before the failure, 0 if
         ' nothing was.
         GetDomainScanOption = iScanOption
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(records)
         Else
             CloseRecordsetEx(records)
         End If
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(conLoad)
         Else
             CloseDBConnectionEx(conLoad)

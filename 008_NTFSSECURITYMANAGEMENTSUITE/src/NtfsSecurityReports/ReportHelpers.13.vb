@@ -20,7 +20,7 @@ Partial Module ReportHelpers
 
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
-        If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabaseType.Access) Then
+        If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             ' In the Temp direction strDefaultDB names the main store and strTempDB the temp one.
             ' Otherwise the two are swapped, so strDefaultDB is not always the main store.
             If (strMoveDataTo = "Temp") Then
@@ -75,7 +75,7 @@ Partial Module ReportHelpers
 
         ' #################### Moving Schedule Info from Old Database to New Empty temp Database #################### 
 
-        If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabaseType.Access) Then
+        If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             ' Export info is copied for every task type.
             MoveExportInfoOfReportsForTask(strMoveDataTo, strDefaultDB, strTempDB, blnIsStandardTask, strTaskName)
         Else
@@ -85,7 +85,7 @@ Partial Module ReportHelpers
 
         ' ################### Moving Schedule report Info from Old Database to New Empty temp Database ####################
 
-        If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabaseType.Access) Then
+        If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             SaveTaskSettings(strMoveDataTo, strDefaultDB, strTempDB, blnIsStandardTask, strTaskName, blnPermissionsScan, blnDomainUserScan, blnSecurityVulnerabilities)
         Else
             SaveTaskRecords(strMoveDataTo, strDefaultDB, strTempDB, blnIsStandardTask, strSingleSQLDefaultTable, strSingleSQLTempTable, strTaskName, blnPermissionsScan, blnDomainUserScan, blnSecurityVulnerabilities)
@@ -98,7 +98,7 @@ Partial Module ReportHelpers
             ' Security vulnerabilities tasks get no criteria copy but still get custom data and
             ' settings.
             If (blnSecurityVulnerabilities = False) Then
-                If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabaseType.Access) Then
+                If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     MoveCriteriaInfoOfReportsForTask(strMoveDataTo, strDefaultDB, strTempDB, strTaskName)
                 Else
                     MoveCriteriaInfoOfReportsForTask2(strMoveDataTo, strDefaultDB, strTempDB, strTaskName)
@@ -106,14 +106,14 @@ Partial Module ReportHelpers
             End If
             ' The custom data calls receive no task name.
             If (blnHasCustomScheduleData = True) Then
-                If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabaseType.Access) Then
+                If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     MoveCustomDataForTask(strMoveDataTo, strDefaultDB, strTempDB)
                 Else
                     MoveCustomDataForTask2(strMoveDataTo, strDefaultDB, strTempDB)
                 End If
             End If
 
-            If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabaseType.Access) Then
+            If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 MoveSettingsInfoOfPermissionsReportForTask(strMoveDataTo, strDefaultDB, strTempDB, strTaskName, ScheduledTaskInfo.HasReportRequiringUsersListSelection, ScheduledTaskInfo.HasReportRequiringSharesListSelection, ScheduledTaskInfo.HasReportRequiringSpecificFolderLevelOption)
             Else
                 MoveSettingsInfoOfPermissionsReportForTask2(strMoveDataTo, strDefaultDB, strTempDB, strTaskName, ScheduledTaskInfo.HasReportRequiringUsersListSelection, ScheduledTaskInfo.HasReportRequiringSharesListSelection, ScheduledTaskInfo.HasReportRequiringSpecificFolderLevelOption)

@@ -29,7 +29,7 @@ Partial Module ReportHelpers
         ' The connections and the recordset are created only for an Access back end. For any other
         ' back end both open flags stay False, nothing is read or written, and only the cleanup
         ' below runs.
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.enumBackEndDatabase.Access Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             oDbConnection = CreateObject("ADODB.Connection")
             oDbConnection_New = CreateObject("ADODB.Connection")
             rs_Users = CreateObject("ADODB.Recordset")
@@ -58,7 +58,7 @@ Partial Module ReportHelpers
                     oDbConnection_New.Execute("Delete from " & strTable_New & " Where [TaskName] =" & Quotes(ReportName), , 128S)
                 End If
 
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.enumBackEndDatabase.Access Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' A forward-only, read-only cursor: the loop makes a single pass and never
                     ' moves back or edits the source rows.
                     bOpen_Rec = OpenRecordSet(rs_Users, strSQL, oDbConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)

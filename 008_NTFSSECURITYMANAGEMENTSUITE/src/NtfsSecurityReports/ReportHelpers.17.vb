@@ -59,13 +59,13 @@ Partial Module ReportHelpers
         Dim SQLadapter As SqlClient.SqlDataAdapter
         Dim strQuery As String = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = BackendDatabases.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If ISEmpty(strFilter) Then
                 strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] = " & Quotes("\\" & strServerName)
             Else
                 strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] = " & Quotes("\\" & strServerName) & " And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = BackendDatabases.Mssql Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ISEmpty(strFilter) Then
                 strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "]." & "dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts] where [ServerName] = " & Quotes("\\" & strServerName)
             Else
@@ -76,7 +76,7 @@ Partial Module ReportHelpers
         OleDBAdapter = Nothing
         SQLConn = Nothing
         objgrdview.DataSource = Nothing
-        If ADConnectionManager.BackEndDatabase = BackendDatabases.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If OpenOLEDBConnection(OleDBConn, strDBName) Then
 
                 OleDBAdapter = New System.Data.OleDb.OleDbDataAdapter(strQuery, OleDBConn)
@@ -85,7 +85,7 @@ Partial Module ReportHelpers
                 objgrdview.DataSource = DataSet.Tables("ResultTable")
             End If
             CloseOLEDBConnection(OleDBConn)
-        ElseIf ADConnectionManager.BackEndDatabase = BackendDatabases.Mssql Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             If OpenSQLConnection(SQLConn, "") Then
                 SQLadapter = New SqlClient.SqlDataAdapter(strQuery, SQLConn)
@@ -142,7 +142,7 @@ Partial Module ReportHelpers
         Dim blnInitTable As Boolean
         blnInitTable = False
 
-        If ADConnectionManager.BackEndDatabase = BackendDatabases.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             DeleteTableRows("tblAccountsList", strDBName, ("[ReportID] = " & Quotes(strReportID)))
             objConAccountsListTable = CreateObject("ADODB.Connection")
             blnRetVal = OpenConnection(objConAccountsListTable, strDBName)
@@ -152,7 +152,7 @@ Partial Module ReportHelpers
         End If
 
         If blnRetVal Then
-            If ADConnectionManager.BackEndDatabase = BackendDatabases.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objAccountsListTable = CreateObject("ADODB.Recordset")
                 blnInitTable = OpenRecordSet(objAccountsListTable, "Select * from [tblAccountsList] where 1=2", objConAccountsListTable, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
             Else
@@ -170,27 +170,27 @@ Partial Module ReportHelpers
                     objAccountsListTable.Update()
                 Next
 
-                If ADConnectionManager.BackEndDatabase = BackendDatabases.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(objAccountsListTable, True)
                 Else
                     CloseRecordsetEx(objAccountsListTable)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = BackendDatabases.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objConAccountsListTable)
             Else
                 CloseDBConnectionEx(objConAccountsListTable)
             End If
         End If
 
-        If ADConnectionManager.BackEndDatabase = BackendDatabases.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(objAccountsListTable, True)
         Else
             CloseRecordsetEx(objAccountsListTable)
         End If
 
-        If ADConnectionManager.BackEndDatabase = BackendDatabases.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(objConAccountsListTable)
         Else
             CloseDBConnectionEx(objConAccountsListTable)
@@ -209,7 +209,7 @@ Partial Module ReportHelpers
         Dim blnInitTable As Boolean
         blnInitTable = False
 
-        If ADConnectionManager.BackEndDatabase = BackendDatabases.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             DeleteTableRows("tblAccountsList", strDBName, ("[ReportID] = " & Quotes(strReportID)))
             objConAccountsListTable = CreateObject("ADODB.Connection")
             blnRetVal = OpenConnection(objConAccountsListTable, strDBName)
@@ -219,7 +219,7 @@ Partial Module ReportHelpers
         End If
 
         If blnRetVal Then
-            If ADConnectionManager.BackEndDatabase = BackendDatabases.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objAccountsListTable = CreateObject("ADODB.Recordset")
                 blnInitTable = OpenRecordSet(objAccountsListTable, "Select * from [tblAccountsList] where 1=2", objConAccountsListTable, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
             Else
@@ -237,27 +237,27 @@ Partial Module ReportHelpers
                     objAccountsListTable.Update()
                 Next
 
-                If ADConnectionManager.BackEndDatabase = BackendDatabases.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(objAccountsListTable, True)
                 Else
                     CloseRecordsetEx(objAccountsListTable)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = BackendDatabases.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objConAccountsListTable)
             Else
                 CloseDBConnectionEx(objConAccountsListTable)
             End If
         End If
 
-        If ADConnectionManager.BackEndDatabase = BackendDatabases.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(objAccountsListTable, True)
         Else
             CloseRecordsetEx(objAccountsListTable)
         End If
 
-        If ADConnectionManager.BackEndDatabase = BackendDatabases.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(objConAccountsListTable)
         Else
             CloseDBConnectionEx(objConAccountsListTable)

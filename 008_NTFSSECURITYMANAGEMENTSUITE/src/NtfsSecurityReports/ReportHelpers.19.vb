@@ -27,7 +27,7 @@ Partial Module ReportHelpers
         blnHideIdenticalPermissions = False
         ' At least one key is required; with both empty no query is built and nothing is read.
         If (Not ISEmpty(strReportID) Or Not ISEmpty(strTaskName)) Then
-            If ADConnectionManager.BackEndDatabase = DataBaseTypes.DB_ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mDBConn = CreateObject("ADODB.Connection")
                 blnOpen = OpenConnection(mDBConn, strDBFullPath)
                 ' The Access table carries no per-resource prefix, so the resource name is cleared
@@ -53,7 +53,7 @@ Partial Module ReportHelpers
                 ' adds nothing. With both keys the result is "WHERE [ReportID] = ... AND
                 ' [TaskName] = ...".
                 strSql = strSql & mFilter & mTaskilter
-                If ADConnectionManager.BackEndDatabase = DataBaseTypes.DB_ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRSTTable = CreateObject("ADODB.Recordset")
                     blnOpenRS = OpenRecordSet(objRSTTable, strSql, mDBConn, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
                 Else
@@ -95,13 +95,13 @@ Partial Module ReportHelpers
                         blnExpired = objRSTTable("Expired").Value
                         blnIncludefiles = IIf(objRSTTable("Include Files").Value = "Y", True, False)
                     End If
-                    If ADConnectionManager.BackEndDatabase = DataBaseTypes.DB_ACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(objRSTTable, True)
                     Else
                         CloseRecordsetEx(objRSTTable)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = DataBaseTypes.DB_ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(mDBConn)
                 Else
                     CloseDBConnectionEx(mDBConn)
@@ -111,14 +111,14 @@ Partial Module ReportHelpers
 ' Reached after normal completion as well as by Resume from the error handler.
 L0:
         If Not objRSTTable Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = DataBaseTypes.DB_ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(objRSTTable, True)
             Else
                 CloseRecordsetEx(objRSTTable)
             End If
         End If
         If Not mDBConn Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = DataBaseTypes.DB_ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(mDBConn)
             Else
                 CloseDBConnectionEx(mDBConn)
@@ -161,7 +161,7 @@ L1:
         ' Both the database path and the report ID are required; otherwise nothing is deleted or
         ' written.
         If (Not ISEmpty(strDBFullPath) And Not ISEmpty(strReportID)) Then
-            If ADConnectionManager.BackEndDatabase = DataBaseTypes.DB_ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' Existing rows for the report are removed first, so the insert below leaves a
                 ' single row per report ID.
                 DeleteTableRows("[tblFolderPermReportLevelOptions]", strDBFullPath, "[ReportID] = " & Quotes(strReportID))
@@ -172,7 +172,7 @@ L1:
                 blnOpen = OpenDBConnectionEx(mDBConn, strDBFullPath)
             End If
             If blnOpen Then
-                If ADConnectionManager.BackEndDatabase = DataBaseTypes.DB_ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRSTTable = CreateObject("ADODB.Recordset")
                     ' WHERE 1=2 returns no rows; the recordset is opened only to get the table's
                     ' columns for AddNew.
@@ -219,13 +219,13 @@ L1:
                     objRSTTable("Include Files") = mIncludefiles
                     ' No row exists until Update commits the values set after AddNew.
                     objRSTTable.Update()
-                    If ADConnectionManager.BackEndDatabase = DataBaseTypes.DB_ACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(objRSTTable, True)
                     Else
                         CloseRecordsetEx(objRSTTable)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = DataBaseTypes.DB_ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(mDBConn)
                 Else
                     CloseDBConnectionEx(mDBConn)
@@ -234,14 +234,14 @@ L1:
         End If
 L0:
         If Not objRSTTable Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = DataBaseTypes.DB_ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(objRSTTable, True)
             Else
                 CloseRecordsetEx(objRSTTable)
             End If
         End If
         If Not mDBConn Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = DataBaseTypes.DB_ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(mDBConn)
             Else
                 CloseDBConnectionEx(mDBConn)

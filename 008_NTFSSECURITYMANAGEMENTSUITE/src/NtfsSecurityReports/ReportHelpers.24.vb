@@ -24,9 +24,9 @@ Partial Module ReportHelpers
  sqlConnection = Nothing
  sqlRecordset = Nothing
 
- If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.enBackEndDatabase.MSAccess Then
+ If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
  baseQuery = NTFS_MDB_COMPUTER_QUERY
- ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.enBackEndDatabase.MS_SQL Then
+ ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
  baseQuery = "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "MainDBtblServers]"
  End If
 
@@ -45,9 +45,9 @@ Partial Module ReportHelpers
  If Not HasData(countQuery, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(listFile, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName())) Then
  arkInfo = CreateObject("NTFSSecSuiteSupport.ARKInfo")
  arkInfo.ErrorLogFileName = NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
- If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.enBackEndDatabase.MSAccess Then
+ If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
  arkInfo.IsMDB = True
- ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.enBackEndDatabase.MS_SQL Then
+ ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
  arkInfo.IsMDB = False
  ' The where 1=2 condition returns no rows, giving an empty recordset that carries only the
  ' table's columns for the component to use.
@@ -58,7 +58,7 @@ Partial Module ReportHelpers
  ' whatever it wrote.
  arkInfo.GetComputersInDomain(domainName, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAMain.lst", True), 0)
 
- If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.enBackEndDatabase.MS_SQL Then
+ If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
  ' The discovery recordset and connection are closed here; the L0 cleanup only handles the ones
  ' opened for reading.
  CloseRecordsetEx(sqlRecordset)
@@ -67,12 +67,12 @@ Partial Module ReportHelpers
  arkInfo = Nothing
  End If
 
- If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.enBackEndDatabase.MSAccess Then
+ If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
  connection = CreateObject("ADODB.Connection")
  recordset = CreateObject("ADODB.Recordset")
  OpenConnection(connection, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAMain.lst", True))
  OpenRecordSet(recordset, "Select * from tblServers where [Domain Name]='" & Replace(domainName, "'", "''") & "'", connection, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
- ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.enBackEndDatabase.MS_SQL Then
+ ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
  If OpenDBConnectionEx(connection, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName()) Then
  NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(connection, recordset, "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "MainDBtblServers] where [Domain Name]='" & Replace(domainName, "'", "''") & "'")
  End If
@@ -219,7 +219,7 @@ Partial Module ReportHelpers
 ' Which close routines run depends on the back end, matching how the connection and recordset were
 ' opened.
 L0:
- If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.enBackEndDatabase.MSAccess Then
+ If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
  CloseRecordset(recordset, True)
  CloseConnection(connection)
  Else

@@ -31,7 +31,7 @@ Partial Module ReportHelpers
             strStatus = String.Empty
             ReportDate = String.Empty
 
-            If ADConnectionManager.BackEndDatabase = BackEndDB.MicrosoftAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 strSQL = "Select [ReportStatus],[ReportDate] from tblStatus where [ReportName]=" & Quotes(strReportID) & " and [Folder Path]=" & Quotes(strFolderPath)
 
                 cn = CreateObject("ADODB.Connection")
@@ -52,7 +52,7 @@ Partial Module ReportHelpers
 
                 CloseConnection(cn)
 
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' The table name joins the tables prefix, the resource name and "tblStatus" inside
                 ' one bracket pair. For example, a prefix of "X_" and strResName "R1" give
                 ' [X_R1tblStatus].
@@ -74,7 +74,7 @@ Partial Module ReportHelpers
             ' Err is filled from the caught exception, so its number and description describe ex.
             WriteToLog(Err.Number, Err.Description, "modglob", "GetBuiltinReportStatus")
         Finally
-            If ADConnectionManager.BackEndDatabase = BackEndDB.MicrosoftAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 If Not cn Is Nothing Then
                     CloseConnection(cn)
                 End If
@@ -110,7 +110,7 @@ Partial Module ReportHelpers
             strStatus = String.Empty
             ReportDate = String.Empty
 
-            If ADConnectionManager.BackEndDatabase = BackEndDB.MicrosoftAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 strSQL = "Select [ReportStatus],[ReportDate] from tblStatus where [TaskName]=" & Quotes(strReportID) & " and [Folder Path]=" & Quotes(strFolderPath)
 
                 cn = CreateObject("ADODB.Connection")
@@ -129,7 +129,7 @@ Partial Module ReportHelpers
 
                 CloseConnection(cn)
 
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 strSQL = "Select [ReportStatus],[ReportDate] from [" & ADConnectionManager.GetSQLTablesName() & strResName & "tblStatus] where [TaskName]=" & Quotes(strReportID) & " and [Folder Path]=" & Quotes(strFolderPath)
 
                 If (OpenDBConnectionEx(cn, strReportDBName) = True) Then
@@ -147,7 +147,7 @@ Partial Module ReportHelpers
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "modglob", "GetSearchReportStatus")
         Finally
-            If ADConnectionManager.BackEndDatabase = BackEndDB.MicrosoftAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 If Not cn Is Nothing Then
                     CloseConnection(cn)
                 End If
@@ -292,7 +292,7 @@ L0:
 
         blnHideIdenticalPermissions = False
 
-        If ADConnectionManager.BackEndDatabase = BackEndDB.MicrosoftAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ''' Create a connection to the database.
             cn = CreateObject("ADODB.Connection")
             rs = CreateObject("ADODB.Recordset")
@@ -308,7 +308,7 @@ L0:
                 End If
                 CloseConnection(cn)
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If (OpenDBConnectionEx(cn, strDBFullPath)) Then
 
                 ' The table name is the tables prefix, the resource name and
@@ -329,7 +329,7 @@ L0:
 
 ' No error is logged here, so a failed read shows up to the caller only as False.
 L0:
-        If ADConnectionManager.BackEndDatabase = BackEndDB.MicrosoftAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             If Not rs Is Nothing Then
                 If rs.state Then
@@ -345,7 +345,7 @@ L0:
             cn = Nothing
             rs = Nothing
 
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             CloseRecordsetEx(rs)
             CloseDBConnectionEx(cnSQL)
             cnSQL = Nothing
@@ -369,7 +369,7 @@ L0:
         Dim strSQL As String
         Dim Retval As Boolean
 
-        If ADConnectionManager.BackEndDatabase = BackEndDB.MicrosoftAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strStatus = ""
             strSQL = "Select [ReportStatus] from tblStatus where [CurrentWindowHandle]=" & Quotes(windowhandle)
 
@@ -390,7 +390,7 @@ L0:
             End If
             CloseConnection(cn)
 
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If OpenDBConnectionEx(cn, ADConnectionManager.GetSQLDBName()) Then
                 strStatus = ""
                 ' This table takes only the tables prefix plus "BRtblStatus", with no resource
@@ -412,7 +412,7 @@ L0:
 L0:
         ' Cleanup here covers only the Access back end; a SQL Server error is logged and the
         ' routine returns without closing anything.
-        If ADConnectionManager.BackEndDatabase = BackEndDB.MicrosoftAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If Not cn Is Nothing Then
                 CloseConnection(cn)
             End If

@@ -28,7 +28,7 @@ Partial Module ReportHelpers
         RecSaved = False
         Opn = False
 
-        If ADConnectionManager.BackEndDatabase = enmBackendDatabase.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' IsSearchReport is not a parameter of this sub. Its value comes from outside, so the
             ' IsSearchReport argument passed to SavePermissionReportHostInputOption does not
             ' decide which database is used here.
@@ -54,7 +54,7 @@ Partial Module ReportHelpers
             strReportSettingstbl = "[" & ADConnectionManager.GetSQLTablesName() & SinglesqlTableResName & "tblReportHostInputSettings]"
             strSQLCmd = "Delete from " & strReportSettingstbl & " WHERE [TaskName] = " & Quotes(strSearchReportName) & ""
         End If
-        If ADConnectionManager.BackEndDatabase = enmBackendDatabase.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             cn = CreateObject("ADODB.Connection")
             Opn = OpenConnection(cn, Strdbname)
         Else
@@ -66,7 +66,7 @@ Partial Module ReportHelpers
             ' Deleting first keeps at most one settings row per report name or task name before
             ' the new row is added.
             cn.Execute(strSQLCmd, , 128S)
-            If ADConnectionManager.BackEndDatabase = enmBackendDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rs = CreateObject("ADODB.Recordset")
                 ' WHERE 1=2 matches no rows, so this opens an empty recordset that carries only
                 ' the table's columns and is used just for AddNew.
@@ -85,13 +85,13 @@ Partial Module ReportHelpers
                 rs("Profile Name") = strProfileName
                 rs("Profile Type") = ProfileType
                 rs.Update()
-                If ADConnectionManager.BackEndDatabase = enmBackendDatabase.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(rs, True)
                 Else
                     CloseRecordsetEx(rs)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = enmBackendDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(cn)
             Else
                 CloseDBConnectionEx(cn)
@@ -101,7 +101,7 @@ Partial Module ReportHelpers
 ' still Nothing. The close helpers are called again here in every case, so they have to accept
 ' closed or Nothing objects.
 L0:
-        If ADConnectionManager.BackEndDatabase = enmBackendDatabase.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(rs, True)
             CloseConnection(cn)
         Else
@@ -121,7 +121,7 @@ L1:
         Dim strDBname As String
         Dim strTableName As String
         Dim SinglesqlTableResName As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = enmBackendDatabase.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If IsSearchReport = False Then
                 strDBname = GObj_DataHandler.DbName("Reports")
             Else
@@ -146,7 +146,7 @@ L1:
 
         strSql = strSql & ""
 
-        If ADConnectionManager.BackEndDatabase = enmBackendDatabase.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' This clears the existing row first, so a report that switches away from the
             ' scan-profile option is left with no settings row.
             DeleteTableRows(strTableName, strDBname, strSql)
@@ -170,7 +170,7 @@ L1:
         strSql = String.Empty
 
         Try
-            If ADConnectionManager.BackEndDatabase = enmBackendDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 ' A report name equal to REPORT_ID selects the Power Search store; every other
                 ' name uses the Reports store.
@@ -198,9 +198,9 @@ L1:
             ' [TaskName].
             strSql = "[Report Name] = " & Quotes(strReportName)
 
-            If ADConnectionManager.BackEndDatabase = enmBackendDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 DeleteTableRows(strTableName, strDBname, strSql)
-            ElseIf ADConnectionManager.BackEndDatabase = enmBackendDatabase.MSSQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If strReportName = REPORT_ID Then
                     ' On SQL Server the delete goes to GetSQLDBName() in both branches. The
                     ' strDBname chosen above is used only on the Access path.
@@ -230,7 +230,7 @@ L1:
         strSql = String.Empty
 
         Try
-            If ADConnectionManager.BackEndDatabase = enmBackendDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 If strreportname = REPORT_ID Then
                     strDBname = GObj_DataHandler.DbName(POWER_SEARCH)
                 Else
@@ -251,9 +251,9 @@ L1:
 
             strSql = "[Report Name] = " & Quotes(strreportname)
 
-            If ADConnectionManager.BackEndDatabase = enmBackendDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 DeleteTableRows(strTableName, strDBname, strSql)
-            ElseIf ADConnectionManager.BackEndDatabase = enmBackendDatabase.MSSQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If strreportname = REPORT_ID Then
                     ZapSQLTable(strTableName, ADConnectionManager.GetSQLDBName(), strSql)
                 Else

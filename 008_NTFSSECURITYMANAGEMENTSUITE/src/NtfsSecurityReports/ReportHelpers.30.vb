@@ -197,9 +197,9 @@ Partial Module ReportHelpers
             ' Permission reports always read through OLE DB from strDBFullPath, whatever backend
             ' is configured.
             If Not IsPermissionReport Then
-                If ADConnectionManager.BackEndDatabase = BackendDatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     isConnectionOpened = OpenOLEDBConnection(objConnection, strDBFullPath)
-                ElseIf ADConnectionManager.BackEndDatabase = BackendDatabaseType.MSSQLServer Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     isConnectionOpened = OpenSQLConnection(SqlConnection)
                 End If
             Else
@@ -208,11 +208,11 @@ Partial Module ReportHelpers
            
             If isConnectionOpened Then
                 If Not IsPermissionReport Then
-                    If ADConnectionManager.BackEndDatabase = BackendDatabaseType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         objAdapter = New OleDbDataAdapter(strQuery, objConnection)
                         objResultxmlDs = New DataSet
                         objAdapter.Fill(objResultxmlDs, "ResultTable")
-                    ElseIf ADConnectionManager.BackEndDatabase = BackendDatabaseType.MSSQLServer Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         objSqlAdapter = New SqlClient.SqlDataAdapter(strQuery, SqlConnection)
                         objResultxmlDs = New DataSet
                         objSqlAdapter.Fill(objResultxmlDs, "ResultTable")
@@ -226,7 +226,7 @@ Partial Module ReportHelpers
                 ' The SQL Server connection is closed as soon as the data is filled. The OLE DB
                 ' connection stays open until the check below.
                 If Not IsPermissionReport Then
-                    If ADConnectionManager.BackEndDatabase = BackendDatabaseType.MSSQLServer Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         objSqlAdapter = Nothing
                         CloseSQLConnection(SqlConnection)
                     End If
@@ -265,11 +265,11 @@ Partial Module ReportHelpers
             End If
             ' The OLE DB connection is closed, and the window lock taken earlier is released, only
             ' for Access or permission reports.
-            If ADConnectionManager.BackEndDatabase = BackendDatabaseType.MSAccess Or IsPermissionReport Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Or IsPermissionReport Then
                 CloseOLEDBConnection(objConnection)
                 LockWindowUpdate(0)
             End If
-            If ADConnectionManager.BackEndDatabase = BackendDatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 intEmailResult = objmailer.ShowEmailDialogForMDB(strQuery, strDBFullPath, False, Nothing, "", Nothing, Nothing, Nothing, False, Nothing, "", "", Nothing, strEmailSettingsText)
             Else
                 intEmailResult = objmailer.ShowEmailDialog(strQuery, CType(ADConnectionManager.CurrentAuthMode, Pelvera.ReportServices.mGlob.AuthenticationMode), strDBFullPath, ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword, False, Nothing, "", Nothing, Nothing, Nothing, False, Nothing, "", "", strEmailSettingsText)

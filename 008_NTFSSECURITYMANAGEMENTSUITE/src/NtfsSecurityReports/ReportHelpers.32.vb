@@ -83,7 +83,7 @@ Partial Module ReportHelpers
 
         Dim blnStatus As Boolean = False
         Try
-            If (ADConnectionManager.BackEndDatabase = BackEnd.MSAccess) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 DeleteTableRows("tblAccountsList", strDBName, "[ReportID] = " & Quotes(strReportID))
                 objConnection = CreateObject("ADODB.Connection")
                 STATUS = OpenConnection(objConnection, strDBName)
@@ -95,7 +95,7 @@ Partial Module ReportHelpers
                 STATUS = OpenDBConnectionEx(objConnection, strDBName)
             End If
             If STATUS Then
-                If (ADConnectionManager.BackEndDatabase = BackEnd.MSAccess) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     objRecordSet = CreateObject("ADODB.Recordset")    'Create a new instance of Recordset Object.
                     blnStatus = OpenRecordSet(objRecordSet, "Select * from [tblAccountsList] where 1=2", objConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -136,13 +136,13 @@ Partial Module ReportHelpers
                     End If
                     ' The recordset and connection are closed with the helper that matches the
                     ' back end that opened them.
-                    If (ADConnectionManager.BackEndDatabase = BackEnd.MSAccess) Then
+                    If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                         CloseRecordset(objRecordSet, True)
                     Else
                         CloseRecordsetEx(objRecordSet)
                     End If
                 End If
-                If (ADConnectionManager.BackEndDatabase = BackEnd.MSAccess) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     CloseConnection(objConnection)
                 Else
                     CloseDBConnectionEx(objConnection)
@@ -166,7 +166,7 @@ Partial Module ReportHelpers
 
         Dim blnStatus As Boolean = False
         Try
-            If (ADConnectionManager.BackEndDatabase = BackEnd.MSAccess) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 DeleteTableRows("tblAccountsList", strDBName, "[ReportID] = " & Quotes(strReportID))
                 objConnection = CreateObject("ADODB.Connection")
                 STATUS = OpenConnection(objConnection, strDBName)
@@ -176,7 +176,7 @@ Partial Module ReportHelpers
             End If
 
             If STATUS Then
-                If (ADConnectionManager.BackEndDatabase = BackEnd.MSAccess) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     objRecordSet = CreateObject("ADODB.Recordset")    'Create a new instance of Recordset Object.
                     blnStatus = OpenRecordSet(objRecordSet, "Select * from [tblAccountsList] where 1=2", objConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -222,13 +222,13 @@ Partial Module ReportHelpers
                         objRecordSet("ReportID").Value = strReportID
                         objRecordSet.Update()
                     End If
-                    If (ADConnectionManager.BackEndDatabase = BackEnd.MSAccess) Then
+                    If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                         CloseRecordset(objRecordSet, True)
                     Else
                         CloseRecordsetEx(objRecordSet)
                     End If
                 End If
-                If (ADConnectionManager.BackEndDatabase = BackEnd.MSAccess) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     CloseConnection(objConnection)
                 Else
                     CloseDBConnectionEx(objConnection)

@@ -27,7 +27,7 @@ Partial Module ReportHelpers
         Dim objTempRS As Object = Nothing
 
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.MicrosoftAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 objTempConnection = CreateObject("ADODB.Connection")
                 objTempRS = CreateObject("ADODB.Recordset")
@@ -85,7 +85,7 @@ Partial Module ReportHelpers
             ' DisplayModules 0 is stored as "ShowAll" and any other value as "LicensedOnly";
             ' Windows authentication is stored as True.
             CheckandCreateDatabaseSettings(IO.Path.Combine(CurrentPath("Settings"), "SQLServerDetails.xml"), _
-                                           IIf(ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.MicrosoftAccess, MDB_DATABASE, SQL_DATABASE), _
+                                           IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, MDB_DATABASE, SQL_DATABASE), _
                                            IIf(ADConnectionManager.CurrentAuthMode = AuthMode.Windows, True, False), _
                                            ADConnectionManager.SQLServerName, _
                                            ADConnectionManager.SQLServerUserName, _
@@ -98,12 +98,12 @@ Partial Module ReportHelpers
             Call WriteToLog(Err.Number, Err.Description, "mGlob", "SetEnumerationSetting")
 
         Finally
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.MicrosoftAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(objTempRS)
             Else
                 CloseRecordsetEx(objTempRS)
             End If
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.MicrosoftAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objTempConnection)
             Else
                 CloseDBConnectionEx(objTempConnection)
@@ -137,7 +137,7 @@ Partial Module ReportHelpers
         Dim temp_PrptmyName As Object
 
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.MicrosoftAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objFilterConnection = CreateObject("ADODB.Connection")
                 objFilterRS = CreateObject("ADODB.Recordset")
                 blnFilterConOpen = OpenConnection(objFilterConnection, StartupModule.GObj_DataHandler.DbName("Filter"))
@@ -149,7 +149,7 @@ Partial Module ReportHelpers
 
             If blnFilterConOpen Then
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.MicrosoftAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     blnReturnValue = OpenRecordSet(objFilterRS, "Select * from tblCustomPropertySettings", objFilterConnection, CursorTypes.adOpenDynamic, LockTypes.adLockPessimistic)
                 Else
                     blnReturnValue = OpenRecordsetEx(objFilterConnection, objFilterRS, _
@@ -173,14 +173,14 @@ Partial Module ReportHelpers
                         ' reports the open.
                         GetConfigPaneSetting = True
                     End While
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.MicrosoftAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(objFilterRS)
                     Else
                         CloseRecordsetEx(objFilterRS)
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.MicrosoftAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(objFilterConnection)
                 Else
                     CloseDBConnectionEx(objFilterConnection)
@@ -193,12 +193,12 @@ Partial Module ReportHelpers
             GetConfigPaneSetting = False
 
         Finally
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.MicrosoftAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(objFilterRS)
             Else
                 CloseRecordsetEx(objFilterRS)
             End If
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.MicrosoftAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objFilterConnection)
             Else
                 CloseDBConnectionEx(objFilterConnection)
@@ -320,7 +320,7 @@ Partial Module ReportHelpers
             varTPath = String.Empty
             ' The "StandardDom" part is added only for SQL Server. For SQL Server the result is
             ' "[" & prefix & "StandardDomtblDomainSummary]"; otherwise the middle part is empty.
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.SQLServer Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 varTPath = "StandardDom"
             End If
 
@@ -401,7 +401,7 @@ Partial Module ReportHelpers
         Dim strSqlConnectionstring As String = String.Empty
         Try
             ' For any other back end no connection is created and the result is False.
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.SQLServer Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' An auth mode that is neither value leaves the connection string empty, and Open
                 ' then throws, which returns False.
                 If ADConnectionManager.CurrentAuthMode = AuthMode.SQLServer Then

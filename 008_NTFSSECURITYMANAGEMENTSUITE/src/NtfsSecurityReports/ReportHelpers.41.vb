@@ -16,7 +16,7 @@ Imports Pelvera.Windows.ActiveDirectory
 Imports System.DirectoryServices
 Imports System.Collections.Generic
 Imports Pelvera.NTFSAuditor.Analyser
-Imports Pelvera.NTFSSecurityManagementSuiteCommon
+Imports NTFSSecurityManagementSuiteCommon
 Imports Pelvera.NTFSSuite.DomainScanner
 Imports Pelvera.NTFSManager.AccessTemplate
 Imports Pelvera.NTFSManager.Analyser
@@ -141,14 +141,14 @@ L1:
         Try
             ' The Access and SQL Server paths open, read and close through different helpers, so
             ' each open and its matching close must stay on the same back-end branch.
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 DBCn = CreateObject("ADODB.Connection")
                 blnReturnVal = OpenConnection(DBCn, GObj_DataHandler.DbName(POWER_SEARCH))
             Else
                 blnReturnVal = OpenDBConnectionEx(DBCn, GObj_DataHandler.SingleSQLDbName(POWER_SEARCH))
             End If
             If blnReturnVal = True Then
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     DBRs = CreateObject("ADODB.Recordset")
                     blnRecordsetOpened = OpenRecordSet(DBRs, "Select * from [" & "tblSearchReports" & "]", DBCn, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -172,13 +172,13 @@ L1:
                         End If
                         DBRs.MoveNext()
                     Loop
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Call CloseRecordset(DBRs, True)
                     Else
                         Call CloseRecordsetEx(DBRs)
                     End If
                 End If
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call CloseConnection(DBCn)
                 Else
                     Call CloseDBConnectionEx(DBCn)
@@ -204,14 +204,14 @@ L1:
         Dim blnRecordsetOpened As Boolean = False
         Dim strAccountName As String
         Try
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 DBCn = CreateObject("ADODB.Connection")
                 blnReturnVal = OpenConnection(DBCn, GObj_DataHandler.DbName(POWER_SEARCH))
             Else
                 blnReturnVal = OpenDBConnectionEx(DBCn, GObj_DataHandler.SingleSQLDbName(POWER_SEARCH))
             End If
             If blnReturnVal = True Then
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     DBRs = CreateObject("ADODB.Recordset")
                     blnRecordsetOpened = OpenRecordSet(DBRs, "Select * from [" & strTableName & "] where [TaskName]=" & Quotes(strTaskName), DBCn, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -237,13 +237,13 @@ L1:
                         Loop
                     End If
 
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Call CloseRecordset(DBRs, True)
                     Else
                         Call CloseRecordsetEx(DBRs)
                     End If
                 End If
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call CloseConnection(DBCn)
                 Else
                     Call CloseDBConnectionEx(DBCn)
@@ -269,7 +269,7 @@ L1:
         Dim blnRecordsetOpened As Boolean = False
         Dim strSearchStartString As String, strSearchEndtring As String
         Try
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then ' backend - MS Access
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then ' backend - MS Access
                 DBCn = CreateObject("ADODB.Connection")
                 ' Folder search strings for revoke tasks come from the Permission Manager
                 ' database, not the Power Search one used by the other loaders.
@@ -278,7 +278,7 @@ L1:
                 blnReturnVal = OpenDBConnectionEx(DBCn, GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER))
             End If
             If blnReturnVal = True Then
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     DBRs = CreateObject("ADODB.Recordset")
                     blnRecordsetOpened = OpenRecordSet(DBRs, "Select * from [" & "tblRevokeFoldersearch" & "] where [TaskName]=" & Quotes(strTaskName), DBCn, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -310,14 +310,14 @@ L1:
                             DBRs.Movenext()
                         Loop
                     End If
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Call CloseRecordset(DBRs, True)
                     Else
                         Call CloseRecordsetEx(DBRs)
                     End If
 
                 End If
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call CloseConnection(DBCn)
                 Else
                     Call CloseDBConnectionEx(DBCn)
@@ -339,14 +339,14 @@ L1:
         Dim blnRecordsetOpened As Boolean = False
         Dim strSearchStartString As String, strSearchEndtring As String
         Try
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then ' backend - MS Access
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then ' backend - MS Access
                 DBCn = CreateObject("ADODB.Connection")
                 blnReturnVal = OpenConnection(DBCn, GObj_DataHandler.DbName(POWER_SEARCH))
             Else
                 blnReturnVal = OpenDBConnectionEx(DBCn, GObj_DataHandler.SingleSQLDbName(POWER_SEARCH))
             End If
             If blnReturnVal = True Then
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     DBRs = CreateObject("ADODB.Recordset")
                     blnRecordsetOpened = OpenRecordSet(DBRs, "Select * from [" & "tblPowerSearchFolderSearchoption" & "] where [TaskName]=" & Quotes(strTaskName), DBCn, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -381,13 +381,13 @@ L1:
                             DBRs.Movenext()
                         Loop
                     End If
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Call CloseRecordset(DBRs, True)
                     Else
                         Call CloseRecordsetEx(DBRs)
                     End If
                 End If
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call CloseConnection(DBCn)
                 Else
                     Call CloseDBConnectionEx(DBCn)

@@ -28,7 +28,7 @@ Partial Module ReportHelpers
         lOk = False : Dim RetVal As Boolean = False
 
         Try
-            If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 lConnection = CreateObject("ADODB.Connection")
                 lOk = OpenConnection(lConnection, Gobj_Manager_DataHandler.DbName(MANAGER_POWER_SEARCH))
             Else
@@ -36,7 +36,7 @@ Partial Module ReportHelpers
             End If
 
             If lOk Then
-                If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     lRecordset = CreateObject("ADODB.Recordset")
                     RetVal = OpenRecordSet(lRecordset, "Select * from [tblPowerSearchFolderSearchoption] where [TaskName]=" & Quotes(strTaskName), lConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -73,7 +73,7 @@ Partial Module ReportHelpers
 
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.ACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(lRecordset, True)
                     Else
                         CloseRecordsetEx(lRecordset)
@@ -81,7 +81,7 @@ Partial Module ReportHelpers
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(lConnection)
                 Else
                     CloseDBConnectionEx(lConnection)
@@ -102,7 +102,7 @@ Partial Module ReportHelpers
         lOk = False : Dim RetVal As Boolean = False
 
         Try
-            If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 lConnection = CreateObject("ADODB.Connection")
                 lOk = OpenConnection(lConnection, Gobj_Manager_DataHandler.DbName(MANAGER_POWER_SEARCH))
             Else
@@ -110,7 +110,7 @@ Partial Module ReportHelpers
             End If
 
             If lOk Then
-                If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     lRecordset = CreateObject("ADODB.Recordset")
                     RetVal = OpenRecordSet(lRecordset, "Select * from [tblSelectedCommonPermissions] where [TaskName]=" & Quotes(strTaskName), lConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -131,7 +131,7 @@ Partial Module ReportHelpers
                         lRecordset.Movenext()
                     End While
 
-                    If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.ACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(lRecordset, True)
                     Else
                         CloseRecordsetEx(lRecordset)
@@ -139,7 +139,7 @@ Partial Module ReportHelpers
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(lConnection)
                 Else
                     CloseDBConnectionEx(lConnection)
@@ -160,7 +160,7 @@ Partial Module ReportHelpers
         lOk = False : Dim RetVal As Boolean = False
 
         Try
-            If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 lConnection = CreateObject("ADODB.Connection")
                 lOk = OpenConnection(lConnection, GObj_DataHandler.DbName(POWER_SEARCH))
             Else
@@ -168,7 +168,7 @@ Partial Module ReportHelpers
             End If
 
             If lOk Then
-                If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     lRecordset = CreateObject("ADODB.Recordset")
                     RetVal = OpenRecordSet(lRecordset, "Select * from [tblSelectedCommonPermissions] where [TaskName]=" & Quotes(strTaskName), lConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -189,7 +189,7 @@ Partial Module ReportHelpers
                         lRecordset.Movenext()
                     End While
 
-                    If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.ACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(lRecordset, True)
                     Else
                         CloseRecordsetEx(lRecordset)
@@ -197,7 +197,7 @@ Partial Module ReportHelpers
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(lConnection)
                 Else
                     CloseDBConnectionEx(lConnection)
@@ -218,7 +218,7 @@ Partial Module ReportHelpers
         lOk = False : Dim RetVal As Boolean = False
 
         Try
-            If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 lConnection = CreateObject("ADODB.Connection")
                 lOk = OpenConnection(lConnection, Gobj_Manager_DataHandler.DbName(MANAGER_POWER_SEARCH))
             Else
@@ -226,7 +226,7 @@ Partial Module ReportHelpers
             End If
 
             If lOk Then
-                If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     lRecordset = CreateObject("ADODB.Recordset")
                     RetVal = OpenRecordSet(lRecordset, "Select * from [tblSelectedBasicPermissions] where [TaskName]=" & Quotes(strTaskName), lConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -247,7 +247,7 @@ Partial Module ReportHelpers
                         lRecordset.Movenext()
                     End While
 
-                    If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.ACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(lRecordset, True)
                     Else
                         CloseRecordsetEx(lRecordset)
@@ -255,7 +255,7 @@ Partial Module ReportHelpers
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(lConnection)
                 Else
                     CloseDBConnectionEx(lConnection)
@@ -276,7 +276,7 @@ Partial Module ReportHelpers
         lOk = False : Dim RetVal As Boolean = False
 
         Try
-            If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 lConnection = CreateObject("ADODB.Connection")
                 lOk = OpenConnection(lConnection, GObj_DataHandler.DbName(POWER_SEARCH))
             Else
@@ -284,7 +284,7 @@ Partial Module ReportHelpers
             End If
 
             If lOk Then
-                If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     lRecordset = CreateObject("ADODB.Recordset")
                     RetVal = OpenRecordSet(lRecordset, "Select * from [tblSelectedBasicPermissions] where [TaskName]=" & Quotes(strTaskName), lConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -305,7 +305,7 @@ Partial Module ReportHelpers
                         lRecordset.Movenext()
                     End While
 
-                    If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.ACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(lRecordset, True)
                     Else
                         CloseRecordsetEx(lRecordset)
@@ -313,7 +313,7 @@ Partial Module ReportHelpers
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(lConnection)
                 Else
                     CloseDBConnectionEx(lConnection)

@@ -15,14 +15,14 @@ Partial Module ReportHelpers
         Try
             ' An Access file uses a new ADODB.Connection created here; on SQL Server CnPSearch is
             ' passed as Nothing to OpenDBConnectionEx.
-            If ADConnectionManager.BackEndDatabase = BackEnd.MDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CnPSearch = CreateObject("ADODB.Connection")
                 flag = OpenConnection(CnPSearch, Gobj_Manager_DataHandler.DbName("Manager Power Search"))
             Else
                 flag = OpenDBConnectionEx(CnPSearch, Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"))
             End If
             If flag = True Then
-                If ADConnectionManager.BackEndDatabase = BackEnd.MDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     RscnPSearch = CreateObject("ADODB.Recordset")
                     flagR = OpenRecordSet(RscnPSearch, "Select * from [tblSelectedAdvancedPermissions] where " & _
                     "[TaskName]=" & Quotes(strTaskName), CnPSearch, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
@@ -45,14 +45,14 @@ Partial Module ReportHelpers
                     End While
                     ' The recordset is closed by the helper that matches the backend that opened
                     ' it, and only when it opened.
-                    If ADConnectionManager.BackEndDatabase = BackEnd.MDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(RscnPSearch, True)
                     Else
                         CloseRecordsetEx(RscnPSearch)
                     End If
                 End If
                 ' The connection is closed whether or not the recordset opened.
-                If ADConnectionManager.BackEndDatabase = BackEnd.MDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(CnPSearch)
                 Else
                     CloseDBConnectionEx(CnPSearch)
@@ -74,14 +74,14 @@ Partial Module ReportHelpers
         Dim flagR As Boolean = False
         Dim strType As String
         Try
-            If ADConnectionManager.BackEndDatabase = BackEnd.MDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CnPSearch = CreateObject("ADODB.Connection")
                 flag = OpenConnection(CnPSearch, Gobj_DataHandler.DbName("Power Search"))
             Else
                 flag = OpenDBConnectionEx(CnPSearch, Gobj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If flag = True Then
-                If ADConnectionManager.BackEndDatabase = BackEnd.MDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     RscnPSearch = CreateObject("ADODB.Recordset")
                     flagR = OpenRecordSet(RscnPSearch, "Select * from [tblSelectedAdvancedPermissions] where " & _
                     "[TaskName]=" & Quotes(strTaskName), CnPSearch, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
@@ -101,13 +101,13 @@ Partial Module ReportHelpers
                         End If
                         RscnPSearch.Movenext()
                     End While
-                    If ADConnectionManager.BackEndDatabase = BackEnd.MDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(RscnPSearch, True)
                     Else
                         CloseRecordsetEx(RscnPSearch)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEnd.MDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(CnPSearch)
                 Else
                     CloseDBConnectionEx(CnPSearch)
@@ -133,14 +133,14 @@ Partial Module ReportHelpers
         strLocalGroup = String.Empty
         strGlobalGroup = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = BackEnd.MDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CnPSearch = CreateObject("ADODB.Connection")
                 flag = OpenConnection(CnPSearch, Gobj_Manager_DataHandler.DbName(MANAGER_POWER_SEARCH))
             Else
                 flag = OpenDBConnectionEx(CnPSearch, Gobj_Manager_DataHandler.SingleSQLDbName(MANAGER_POWER_SEARCH))
             End If
             If flag = True Then
-                If ADConnectionManager.BackEndDatabase = BackEnd.MDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     RscnPSearch = CreateObject("ADODB.Recordset")
                     flagR = OpenRecordSet(RscnPSearch, "Select * from [tblSearchReports] where [TaskName]=" & Quotes(ReportName), CnPSearch, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -168,13 +168,13 @@ Partial Module ReportHelpers
                         ' Returned as the raw column text; it is not converted to Boolean.
                         IsBasic = RscnPSearch("IsBasic").value.ToString
                     End If
-                    If ADConnectionManager.BackEndDatabase = BackEnd.MDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(RscnPSearch, True)
                     Else
                         CloseRecordsetEx(RscnPSearch)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEnd.MDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(CnPSearch)
                 Else
                     CloseDBConnectionEx(CnPSearch)
@@ -200,14 +200,14 @@ Partial Module ReportHelpers
         strLocalGroup = String.Empty
         strGlobalGroup = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = BackEnd.MDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CnPSearch = CreateObject("ADODB.Connection")
                 flag = OpenConnection(CnPSearch, Gobj_DataHandler.DbName(POWER_SEARCH))
             Else
                 flag = OpenDBConnectionEx(CnPSearch, Gobj_DataHandler.SingleSQLDbName(POWER_SEARCH))
             End If
             If flag = True Then
-                If ADConnectionManager.BackEndDatabase = BackEnd.MDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     RscnPSearch = CreateObject("ADODB.Recordset")
                     flagR = OpenRecordSet(RscnPSearch, "Select * from [tblSearchReports] where [TaskName]=" & Quotes(ReportName), CnPSearch, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -233,13 +233,13 @@ Partial Module ReportHelpers
                         ReportType = RscnPSearch("ReportType").value.ToString
                         IsBasic = RscnPSearch("IsBasic").value.ToString
                     End If
-                    If ADConnectionManager.BackEndDatabase = BackEnd.MDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(RscnPSearch, True)
                     Else
                         CloseRecordsetEx(RscnPSearch)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEnd.MDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(CnPSearch)
                 Else
                     CloseDBConnectionEx(CnPSearch)

@@ -29,14 +29,14 @@ Partial Module ReportHelpers
         Dim blnREcordOpen As Boolean = False
         Dim counter As Integer
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 adoConnection = CreateObject("ADODB.Connection")
                 blnOpen = OpenConnection(adoConnection, GObj_DataHandler.DbName(POWER_SEARCH))
             Else
                 blnOpen = OpenDBConnectionEx(adoConnection, GObj_DataHandler.SingleSQLDbName(POWER_SEARCH))
             End If
             If blnOpen Then
-                If ADConnectionManager.BackEndDatabase = BackEndType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     adoRecordset = CreateObject("ADODB.Recordset")
                     blnREcordOpen = OpenRecordSet(adoRecordset, "Select * from [tblSharedFoldersList] where [TaskName]=" & Quotes(strTaskName), adoConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -74,7 +74,7 @@ Partial Module ReportHelpers
                     End If
                     ' The recordset is closed only inside this branch because it was opened only
                     ' when blnREcordOpen is True. It must be closed before its connection.
-                    If ADConnectionManager.BackEndDatabase = BackEndType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(adoRecordset, True)
                     Else
                         CloseRecordsetEx(adoRecordset)
@@ -82,7 +82,7 @@ Partial Module ReportHelpers
                 End If
                 ' The connection is closed whether or not the recordset opened, so a failed query
                 ' still releases it.
-                If ADConnectionManager.BackEndDatabase = BackEndType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(adoConnection)
                 Else
                     CloseDBConnectionEx(adoConnection)
@@ -103,14 +103,14 @@ Partial Module ReportHelpers
         Dim blnOpen As Boolean = False
         Dim blnREcordOpen As Boolean = False
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 adoConnection = CreateObject("ADODB.Connection")
                 blnOpen = OpenConnection(adoConnection, GObj_DataHandler.DbName(POWER_SEARCH))
             Else
                 blnOpen = OpenDBConnectionEx(adoConnection, GObj_DataHandler.SingleSQLDbName(POWER_SEARCH))
             End If
             If blnOpen Then
-                If ADConnectionManager.BackEndDatabase = BackEndType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     adoRecordset = CreateObject("ADODB.Recordset")
                     blnREcordOpen = OpenRecordSet(adoRecordset, "Select * from [tblSharedFoldersList] where [TaskName]=" & Quotes(strTaskName), adoConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -125,13 +125,13 @@ Partial Module ReportHelpers
                             adoRecordset.Movenext()
                         Loop
                     End If
-                    If ADConnectionManager.BackEndDatabase = BackEndType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(adoRecordset, True)
                     Else
                         CloseRecordsetEx(adoRecordset)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(adoConnection)
                 Else
                     CloseDBConnectionEx(adoConnection)
@@ -154,20 +154,20 @@ Partial Module ReportHelpers
         Dim blnREcordOpen As Boolean = False
         GetManagerSelectedAccountsForSearch = New List(Of String)
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 adoConnection = CreateObject("ADODB.Connection")
                 ' Access reads the manager database file by its fixed file name. SQL Server reads
                 ' the single configured database, and the manager tables are told apart only by
                 ' their name prefix.
                 blnOpen = OpenConnection(adoConnection, CurrentPath(MANAGER_POWER_SEARCH_DB, True))
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndType.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnOpen = OpenDBConnectionEx(adoConnection, ADConnectionManager.GetSQLDBName())
             End If
             If blnOpen Then
-                If ADConnectionManager.BackEndDatabase = BackEndType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     adoRecordset = CreateObject("ADODB.Recordset")
                     blnREcordOpen = OpenRecordSet(adoRecordset, "Select * from [tblAccountsList] where [TaskName] = " & Quotes(strReportName), adoConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = BackEndType.SQLServer Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     blnREcordOpen = OpenRecordsetEx(adoConnection, adoRecordset, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "ManagerPowerSearchtblAccountsList] where [TaskName] = " & Quotes(strReportName))
                 End If
                 If blnREcordOpen Then
@@ -175,13 +175,13 @@ Partial Module ReportHelpers
                         GetManagerSelectedAccountsForSearch.Add(adoRecordset("Account Name").Value)
                         adoRecordset.MoveNext()
                     Loop
-                    If ADConnectionManager.BackEndDatabase = BackEndType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(adoRecordset, True)
                     Else
                         CloseRecordsetEx(adoRecordset)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(adoConnection)
                 Else
                     CloseDBConnectionEx(adoConnection)
@@ -203,17 +203,17 @@ Partial Module ReportHelpers
         Dim blnREcordOpen As Boolean = False
         GetSelectedAccountsForSearch = New List(Of String)
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 adoConnection = CreateObject("ADODB.Connection")
                 blnOpen = OpenConnection(adoConnection, CurrentPath(POWER_SEARCH_DB, True))
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndType.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnOpen = OpenDBConnectionEx(adoConnection, ADConnectionManager.GetSQLDBName())
             End If
             If blnOpen Then
-                If ADConnectionManager.BackEndDatabase = BackEndType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     adoRecordset = CreateObject("ADODB.Recordset")
                     blnREcordOpen = OpenRecordSet(adoRecordset, "Select * from [tblAccountsList] where [TaskName] = " & Quotes(strReportName), adoConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = BackEndType.SQLServer Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     blnREcordOpen = OpenRecordsetEx(adoConnection, adoRecordset, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblAccountsList] where [TaskName] = " & Quotes(strReportName))
                 End If
                 If blnREcordOpen Then
@@ -221,13 +221,13 @@ Partial Module ReportHelpers
                         GetSelectedAccountsForSearch.Add(adoRecordset("Account Name").Value)
                         adoRecordset.MoveNext()
                     Loop
-                    If ADConnectionManager.BackEndDatabase = BackEndType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(adoRecordset, True)
                     Else
                         CloseRecordsetEx(adoRecordset)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(adoConnection)
                 Else
                     CloseDBConnectionEx(adoConnection)

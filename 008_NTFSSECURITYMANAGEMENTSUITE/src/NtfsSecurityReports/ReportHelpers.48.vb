@@ -29,7 +29,7 @@ Partial Module ReportHelpers
                 MStrDomainName = AStr_DomainName
             End If
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabases.msADVista Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rsMDBCompInAR_All = CreateObject("ADODB.Connection")
                 rsMDBCompInAR = CreateObject("ADODB.Recordset")
                 mBOpenCon = OpenConnection(rsMDBCompInAR_All, CurrentPath("NTFSSAMain.lst", True))
@@ -39,7 +39,7 @@ Partial Module ReportHelpers
             ' The recordset is closed only when the connection opened. The connection close below
             ' runs either way.
             If mBOpenCon Then                'Open audit computers datatable
-                If ADConnectionManager.BackEndDatabase = BackEndDatabases.msADVista Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Single quotes are doubled so a domain name containing an apostrophe stays
                     ' inside the SQL literal.
                     mBOpenRecSet = OpenRecordSet(rsMDBCompInAR, "Select * from tblADServers where [Domain Name]='" & Replace(MStrDomainName, "'", "''") & "'", rsMDBCompInAR_All, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
@@ -71,13 +71,13 @@ Partial Module ReportHelpers
                         End If
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDatabases.msADVista Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(rsMDBCompInAR, True)
                 Else
                     CloseRecordsetEx(rsMDBCompInAR)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = BackEndDatabases.msADVista Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(rsMDBCompInAR_All)
             Else
                 CloseDBConnectionEx(rsMDBCompInAR_All)
@@ -117,9 +117,9 @@ Partial Module ReportHelpers
         End If
         ' The caller cannot tell from the result whether any item was added.
         GetCompInDomainOnlyDCForCombo = True
-        If ADConnectionManager.BackEndDatabase = BackEndDatabases.msADVista Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             mStrSelCompQuery = NTFS_MDB_COMPUTER_QUERY
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabases.NtfsSqlServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             mStrSelCompQuery = "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblServers]"
         End If
         ' This existence check covers every stored server of the domain. A domain with stored
@@ -127,13 +127,13 @@ Partial Module ReportHelpers
         Dim mQueryVar As String = mStrSelCompQuery & " where [Domain Name]='" & Replace(MStrDomainName, "'", "''") & "'"
         ' Only when nothing is stored for the domain are the computers collected from the domain
         ' itself.
-        If Not HasData(mQueryVar, IIf(ADConnectionManager.BackEndDatabase = BackEndDatabases.msADVista, CurrentPath("NTFSSAMain.lst", True), ADConnectionManager.GetSQLDBName())) Then
+        If Not HasData(mQueryVar, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), ADConnectionManager.GetSQLDBName())) Then
             Dim rsmafERRORX As Object
             rsmafERRORX = CreateObject("NTFSSecSuiteSupport.ARKInfo")
             rsmafERRORX.ErrorLogFileName = CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
-            If ADConnectionManager.BackEndDatabase = BackEndDatabases.msADVista Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rsmafERRORX.IsMDB = True
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabases.NtfsSqlServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 rsmafERRORX.IsMDB = False
                 ' The condition 1=2 returns no rows but gives an open recordset on the servers
                 ' table, which is handed to the collector. If it fails, the function leaves with
@@ -144,19 +144,19 @@ Partial Module ReportHelpers
                 rsmafERRORX.rsSQLConnct = rsComputer
             End If
             rsmafERRORX.GetComputersInDomain(MStrDomainName, CurrentPath("NTFSSAMain.lst", True), 0)
-            If ADConnectionManager.BackEndDatabase = BackEndDatabases.NtfsSqlServer Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 CloseRecordsetEx(rsComputer)
                 CloseDBConnectionEx(rsMDBCompInAR_base)
             End If
             rsmafERRORX = Nothing
         End If
-        If ADConnectionManager.BackEndDatabase = BackEndDatabases.msADVista Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             rsMDBCompInAR_All = CreateObject("ADODB.Connection")
             rsMDBCompInAR = CreateObject("ADODB.Recordset")
             OpenConnection(rsMDBCompInAR_All, CurrentPath("NTFSSAMain.lst", True))
             ' Only rows marked as domain controllers are read here and in the SQL branch.
             OpenRecordSet(rsMDBCompInAR, "Select * from tblServers where [Domain Name]='" & Replace(MStrDomainName, "'", "''") & "' and [Server Type]='DC'", rsMDBCompInAR_All, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabases.NtfsSqlServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If OpenDBConnectionEx(rsMDBCompInAR_All, ADConnectionManager.GetSQLDBName()) Then
                 'Open audit computers datatable
                 mGlob.OpenRecordsetEx(rsMDBCompInAR_All, rsMDBCompInAR, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblServers] where [Domain Name]='" & Replace(MStrDomainName, "'", "''") & "' and [Server Type]='DC'")
@@ -189,7 +189,7 @@ Partial Module ReportHelpers
 ' Both normal completion and the error handler arrive here, so the close calls run after a logged
 ' error too.
 L0:
-        If ADConnectionManager.BackEndDatabase = BackEndDatabases.msADVista Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(rsMDBCompInAR, True)
             CloseConnection(rsMDBCompInAR_All)
         Else
@@ -222,7 +222,7 @@ L1:
                 ldomain = AStr_DomainName
             End If
             Dim mStrTable As String = String.Empty
-            If ADConnectionManager.BackEndDatabase = BackEndDatabases.NtfsSqlServer Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' For SQL Server the table becomes prefix plus MainDBtblADServers, the same name
                 ' read in AddComboItems.
                 mStrTable = "MainDB"
@@ -243,7 +243,7 @@ L1:
                 AddNodesOnlyDCForCombo(cboReference, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
             Else
                 'remove nodes
-                If ADConnectionManager.BackEndDatabase = BackEndDatabases.msADVista Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     DeleteTableRows("tblADServers", CurrentPath("NTFSSAMain.lst", True), "[Domain Name]=" & Quotes(ldomain))
                 Else
                     ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & mStrTable & "tblADServers]", ADConnectionManager.GetSQLDBName(), "[Domain Name]=" & Quotes(ldomain))

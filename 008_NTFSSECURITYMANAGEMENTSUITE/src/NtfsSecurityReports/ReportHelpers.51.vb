@@ -11,36 +11,36 @@ Partial Module ReportHelpers
             ' strResource must be one of these three exact keys. Any other value runs no query and
             ' leaves ReportGenerated and Status unchanged.
             If strResource = "Resources-Folders" Then
-                If ADConnectionManager.BackEndDatabase = BackEnd.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Folder and file reports are keyed by the host in UNC form, for example host
                     ' SRV01 is matched as \\SRV01. Share reports further down are keyed by the
                     ' bare domain name.
                     strQuery = "Select ReportStatus,ReportDate from tblStatus Where Src=" & Quotes("\\" & GObj_DataHandler.GStr_Host) & " And ReportName = " & Quotes("Folders")
-                    Call GetReportStatusWithTableName(strQuery, IIf(ADConnectionManager.BackEndDatabase = BackEnd.MSAccess, GObj_DataHandler.DbName("Resources"), GObj_DataHandler.SingleSQLDbName("Resources")), ReportGenerated, Status)
+                    Call GetReportStatusWithTableName(strQuery, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Resources"), GObj_DataHandler.SingleSQLDbName("Resources")), ReportGenerated, Status)
                 Else
                     ' SQL Server keeps every store in one database, so the table name is the
                     ' configured prefix plus a per-store name. Access uses a separate database per
                     ' store with a plain tblStatus.
                     strQuery = "Select ReportStatus,ReportDate from [" & ADConnectionManager.GetSQLTablesName() & "ResourcetblStatus] Where Src=" & Quotes("\\" & GObj_DataHandler.GStr_Host) & " And ReportName = " & Quotes("Folders")
-                    Call GetReportStatusWithTableName(strQuery, IIf(ADConnectionManager.BackEndDatabase = BackEnd.MSAccess, GObj_DataHandler.DbName("Resources"), GObj_DataHandler.SingleSQLDbName("Resources")), ReportGenerated, Status)
+                    Call GetReportStatusWithTableName(strQuery, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Resources"), GObj_DataHandler.SingleSQLDbName("Resources")), ReportGenerated, Status)
                 End If
 
             ElseIf strResource = "Resources-Files" Then
-                If ADConnectionManager.BackEndDatabase = BackEnd.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     strQuery = "Select ReportStatus,ReportDate from tblStatus Where Src=" & Quotes("\\" & GObj_DataHandler.GStr_Host) & " And ReportName = " & Quotes("Files")
-                    Call GetReportStatusWithTableName(strQuery, IIf(ADConnectionManager.BackEndDatabase = BackEnd.MSAccess, GObj_DataHandler.DbName("Resources"), GObj_DataHandler.SingleSQLDbName("Resources")), ReportGenerated, Status)
+                    Call GetReportStatusWithTableName(strQuery, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Resources"), GObj_DataHandler.SingleSQLDbName("Resources")), ReportGenerated, Status)
                 Else
                     strQuery = "Select ReportStatus,ReportDate from [" & ADConnectionManager.GetSQLTablesName() & "ResourcetblStatus] Where Src=" & Quotes("\\" & GObj_DataHandler.GStr_Host) & " And ReportName = " & Quotes("Files")
-                    Call GetReportStatusWithTableName(strQuery, IIf(ADConnectionManager.BackEndDatabase = BackEnd.MSAccess, GObj_DataHandler.DbName("Resources"), GObj_DataHandler.SingleSQLDbName("Resources")), ReportGenerated, Status)
+                    Call GetReportStatusWithTableName(strQuery, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Resources"), GObj_DataHandler.SingleSQLDbName("Resources")), ReportGenerated, Status)
                 End If
 
             ElseIf strResource = "Domains-Shares" Then
-                If ADConnectionManager.BackEndDatabase = BackEnd.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     strQuery = "Select ReportStatus,ReportDate from tblStatus Where Src=" & Quotes(GObj_DataHandler.GStr_Domain) & " And ReportName = " & Quotes("Shares")
-                    Call GetReportStatusWithTableName(strQuery, IIf(ADConnectionManager.BackEndDatabase = BackEnd.MSAccess, GObj_DataHandler.DbName("Domains"), GObj_DataHandler.SingleSQLDbName("Domains")), ReportGenerated, Status)
+                    Call GetReportStatusWithTableName(strQuery, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Domains"), GObj_DataHandler.SingleSQLDbName("Domains")), ReportGenerated, Status)
                 Else
                     strQuery = "Select ReportStatus,ReportDate from [" & ADConnectionManager.GetSQLTablesName() & "StandardDomtblStatus] Where Src=" & Quotes(GObj_DataHandler.GStr_Domain) & " And ReportName = " & Quotes("Shares")
-                    Call GetReportStatusWithTableName(strQuery, IIf(ADConnectionManager.BackEndDatabase = BackEnd.MSAccess, GObj_DataHandler.DbName("Domains"), GObj_DataHandler.SingleSQLDbName("Domains")), ReportGenerated, Status)
+                    Call GetReportStatusWithTableName(strQuery, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Domains"), GObj_DataHandler.SingleSQLDbName("Domains")), ReportGenerated, Status)
                 End If
             End If
         Catch ex As Exception
@@ -82,7 +82,7 @@ Partial Module ReportHelpers
         Dim blnOpen As Boolean = False
         Dim blnValue As Boolean = False
         Try
-            If ADConnectionManager.BackEndDatabase = BackEnd.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConnection = CreateObject("ADODB.Connection")
                 objRS = CreateObject("ADODB.Recordset")
                 blnValue = OpenConnection(objConnection, GObj_DataHandler.DbName("Filter"))
@@ -90,7 +90,7 @@ Partial Module ReportHelpers
                 blnValue = OpenDBConnectionEx(objConnection, GObj_DataHandler.SingleSQLDbName("Filter"))
             End If
             If blnValue Then
-                If ADConnectionManager.BackEndDatabase = BackEnd.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     'get the startup flag
                     blnOpen = OpenRecordSet(objRS, "Select * from tblCustomPropertySettings", objConnection, CursorTypes.adOpenDynamic, LockTypes.adLockPessimistic)
                 Else
@@ -113,7 +113,7 @@ Partial Module ReportHelpers
                         ' Startup. If there are several Startup rows, the last one read wins.
                         blnRet = True
                     Loop
-                    If ADConnectionManager.BackEndDatabase = BackEnd.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                         CloseRecordset(objRS, True)
                     Else
@@ -121,7 +121,7 @@ Partial Module ReportHelpers
                     End If
 
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEnd.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(objConnection)
                 Else
                     CloseDBConnectionEx(objConnection)
@@ -133,13 +133,13 @@ Partial Module ReportHelpers
             ' An exception makes the result False without writing to the log.
             blnRet = False
         Finally
-            If ADConnectionManager.BackEndDatabase = BackEnd.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(objRS, True)
             Else
                 CloseRecordsetEx(objRS)
             End If
 
-            If ADConnectionManager.BackEndDatabase = BackEnd.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objConnection)
             Else
                 CloseDBConnectionEx(objConnection)
@@ -152,7 +152,7 @@ Partial Module ReportHelpers
         Dim objRS As Object = Nothing
 
         Try
-            If ADConnectionManager.BackEndDatabase = BackEnd.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConnection = CreateObject("ADODB.Connection")
                 objRS = CreateObject("ADODB.Recordset")
                 If OpenConnection(objConnection, GObj_DataHandler.DbName("Filter")) Then
@@ -207,7 +207,7 @@ Partial Module ReportHelpers
         Dim objRS As Object = Nothing
         Dim strAVSQuery As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = BackEnd.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConnection = CreateObject("ADODB.Connection")
                 objRS = CreateObject("ADODB.Recordset")
                 'clear the profile list
@@ -252,7 +252,7 @@ Partial Module ReportHelpers
     Public Sub ClearDomainProfile(Optional ByVal blnCustomRefresh As Boolean = False)
         Try
             'clear the profile list
-            If ADConnectionManager.BackEndDatabase = BackEnd.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 DeleteTableRows("[tblDomainScanProfileList]", mGlob.CurrentPath("NTFSSAinfo.src", True), "")
             Else
                 ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & "InfotblDomainScanProfileList]", ADConnectionManager.GetSQLDBName(), "")
@@ -282,7 +282,7 @@ Partial Module ReportHelpers
         Dim blnValue As Boolean = False
         Dim blnOpen As Boolean = False
         Try
-            If ADConnectionManager.BackEndDatabase = BackEnd.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConnection = CreateObject("ADODB.Connection")
                 objRS = CreateObject("ADODB.Recordset")
                 ' The Access profile list is kept in NTFSSAInfo.src under the application path,
@@ -294,7 +294,7 @@ Partial Module ReportHelpers
             End If
 
             If blnValue Then
-                If ADConnectionManager.BackEndDatabase = BackEnd.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     blnOpen = OpenRecordSet(objRS, "Select * from [tblDomainScanProfileList]", objConnection, CursorTypes.adOpenDynamic, LockTypes.adLockPessimistic)
                 Else
                     blnOpen = mGlob.OpenRecordsetEx(objConnection, objRS, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "InfotblDomainScanProfileList]")
@@ -310,14 +310,14 @@ Partial Module ReportHelpers
                         objRS.MoveNext()
                         blnRet = True
                     Loop
-                    If ADConnectionManager.BackEndDatabase = BackEnd.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(objRS, True)
                     Else
                         CloseRecordsetEx(objRS)
                     End If
 
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEnd.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(objConnection)
                 Else
                     CloseDBConnectionEx(objConnection)
@@ -328,13 +328,13 @@ Partial Module ReportHelpers
             blnRet = False
             Call mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "GetDomainProfileStatus")
         Finally
-            If ADConnectionManager.BackEndDatabase = BackEnd.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(objRS, True)
             Else
                 CloseRecordsetEx(objRS)
             End If
 
-            If ADConnectionManager.BackEndDatabase = BackEnd.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objConnection)
             Else
                 CloseDBConnectionEx(objConnection)

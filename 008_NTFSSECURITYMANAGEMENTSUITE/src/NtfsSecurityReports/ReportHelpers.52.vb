@@ -47,10 +47,10 @@ Partial Module ReportHelpers
 ' Both the success and error paths end here. Recordset and connection are closed only for the
 ' read-only file backend.
 Err_Renamed:
-        If ADConnectionManager.BackEndDatabase = mGlob.DBType.xRead_Only_File Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(objRS, True)
         End If
-        If ADConnectionManager.BackEndDatabase = mGlob.DBType.xRead_Only_File Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(objConnection)
         End If
         Exit Function
@@ -119,10 +119,10 @@ ErrorHandler:
         End If
 
 err_Renamed:
-        If ADConnectionManager.BackEndDatabase = mGlob.DBType.xRead_Only_File Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(objRs, True)
         End If
-        If ADConnectionManager.BackEndDatabase = mGlob.DBType.xRead_Only_File Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(objConnection)
         End If
         Exit Function
@@ -169,10 +169,10 @@ ErrorHandler:
             End If
         End If
 Err_Renamed:
-        If ADConnectionManager.BackEndDatabase = mGlob.DBType.xRead_Only_File Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(objRs, True)
         End If
-        If ADConnectionManager.BackEndDatabase = mGlob.DBType.xRead_Only_File Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(objConnection)
         End If
         Exit Function
@@ -230,9 +230,9 @@ ErrorHandler:
             Select Case StartupModule.FindDatabase(IO.Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml"), isWindowsAuth, ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, isNewDB)
 
                 Case MDB_DATABASE
-                    ADConnectionManager.BackEndDatabase = mGlob.DBType.xRead_Only_File
+                    ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
                 Case Else
-                    ADConnectionManager.BackEndDatabase = mGlob.DBType.xSql_Database
+                    ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
             End Select
 
             If isNewDB = True Then

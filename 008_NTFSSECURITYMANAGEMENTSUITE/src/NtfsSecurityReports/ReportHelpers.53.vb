@@ -47,7 +47,7 @@ Partial Module ReportHelpers
 				Else
 					strDName = AStr_DomainName
 				End If
-				If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEnds.Access Then
+				If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 					con = CreateObject("ADODB.Connection")
 					rs = CreateObject("ADODB.Recordset")
 					bOk = OpenConnection(con, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAMain.lst", True))
@@ -57,7 +57,7 @@ Partial Module ReportHelpers
 
 				If (bOk = True) Then
 
-					If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEnds.Access Then
+					If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 						' Single quotes are doubled so a domain name such as O'Neil stays inside
 						' the SQL string literal. ADConnectionManager.Where is appended as it
 						' stands.
@@ -271,13 +271,13 @@ Partial Module ReportHelpers
 					End If
 					' The recordset is closed only when the connection opened. The connection
 					' close below is attempted in both cases.
-					If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEnds.Access Then
+					If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 						CloseRecordset(rs, True)
 					Else
 						CloseRecordsetEx(rs)
 					End If
 				End If
-				If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEnds.Access Then
+				If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 					CloseConnection(con)
 				Else
 					CloseDBConnectionEx(con)

@@ -51,9 +51,9 @@ Partial Friend Module ReportHelpers
     sqlRs = Nothing
     sqlConn = Nothing
 
-    If ADConnectionManager.BackEndDatabase = BackEndDatabase.MDB Then
+    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
       query = NTFS_MDB_COMPUTER_QUERY
-    ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabase.SQLServer Then
+    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
       ' The SQL Server table name carries the prefix from GetSQLTablesName and is bracketed, so
       ' the prefix may contain spaces.
       query = "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblServers]"
@@ -63,16 +63,16 @@ Partial Friend Module ReportHelpers
 
     ' IIf is a function, so both CurrentPath and GetSQLDBName are evaluated whichever backend is
     ' active.
-    Dim dbPath As String = IIf(ADConnectionManager.BackEndDatabase = BackEndDatabase.MDB, _
+    Dim dbPath As String = IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, _
       mGlob.CurrentPath("NTFSSAMain.lst", True), ADConnectionManager.GetSQLDBName())
     ' Apostrophes are doubled for the SQL literal, so a domain ab'c is matched as 'ab''c'. The
     ' scan runs only when this finds no row.
     If Not HasData(query & " where [Domain Name]='" & Replace(domain, "'", "''") & "'", dbPath) Then
       arkInfo = CreateObject("NTFSSecSuiteSupport.ARKInfo")
       arkInfo.ErrorLogFileName = mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
-      If ADConnectionManager.BackEndDatabase = BackEndDatabase.MDB Then
+      If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
         arkInfo.IsMDB = True
-      ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabase.SQLServer Then
+      ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
         arkInfo.IsMDB = False
         ' "where 1=2" returns no rows but still yields a recordset with the table's columns. That
         ' recordset is handed to arkInfo.
@@ -81,7 +81,7 @@ Partial Friend Module ReportHelpers
         arkInfo.rsSQLConnct = sqlRs
       End If
       arkInfo.GetComputersInDomain(domain, mGlob.CurrentPath("NTFSSAMain.lst", True), 0)
-      If ADConnectionManager.BackEndDatabase = BackEndDatabase.SQLServer Then
+      If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
         ' Only SQL Server mode opened a connection for the scan, so only that mode closes one
         ' here.
         CloseRecordsetEx(sqlRs)
@@ -90,14 +90,14 @@ Partial Friend Module ReportHelpers
       arkInfo = Nothing
     End If
 
-    If ADConnectionManager.BackEndDatabase = BackEndDatabase.MDB Then
+    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
       dbConn = CreateObject("ADODB.Connection")
       rsServers = CreateObject("ADODB.Recordset")
 
       OpenConnection(dbConn, mGlob.CurrentPath("NTFSSAMain.lst", True))
       OpenRecordSet(rsServers, "Select * from tblServers where [Domain Name]='" & Replace(domain, "'", "''") & "'", _
         dbConn, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
-    ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabase.SQLServer Then
+    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
       If OpenDBConnectionEx(dbConn, ADConnectionManager.GetSQLDBName()) Then
         mGlob.OpenRecordsetEx(dbConn, rsServers, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblServers] where [Domain Name]='" & Replace(domain, "'", "''") & "'")
       End If
@@ -337,7 +337,7 @@ Partial Friend Module ReportHelpers
 ErrHand:
     ' This runs on normal completion and after an error, so both objects are closed on every path
     ' that reaches it.
-    If ADConnectionManager.BackEndDatabase = BackEndDatabase.MDB Then
+    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
       CloseRecordset(rsServers, True)
       CloseConnection(dbConn)
     Else

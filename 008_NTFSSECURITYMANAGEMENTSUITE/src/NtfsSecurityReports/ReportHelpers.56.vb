@@ -244,7 +244,7 @@ Partial Module ReportHelpers
         Dim blnRs As Boolean = False
 
         Try
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndDatabases.Access Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mDB = CreateObject("ADODB.Connection")
                 mRet = OpenConnection(mDB, strDBName)
             Else
@@ -252,7 +252,7 @@ Partial Module ReportHelpers
             End If
             If mRet = True Then
                 'Open RecordSet
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndDatabases.Access Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     mRs = CreateObject("ADODB.Recordset")
                     blnRs = OpenRecordSet(mRs, "Select * from [tblAccountsList] where [TaskName]=" & Quotes(strTaskName) & " and [Reportid]= " & Quotes(strReportID), mDB, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -284,14 +284,14 @@ Partial Module ReportHelpers
                     Loop
                     ' Each recordset and connection is closed with the helper that matches the
                     ' back end it was opened with. The connection is closed only if it opened.
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndDatabases.Access Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(mRs)
                     Else
                         CloseRecordsetEx(mRs)
                     End If
 
                 End If
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndDatabases.Access Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(mDB)
                 Else
                     CloseDBConnectionEx(mDB)

@@ -104,7 +104,7 @@ Partial Module ReportHelpers
 
             ' The Access back end uses late-bound ADODB objects on the local list file; the SQL
             ' back end gets its connection from OpenDBConnectionEx.
-            If ADConnectionManager.BackEndDatabase = zBackEndDatabase.ACCESS_2007_DB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 clsCnt = CreateObject("ADODB.Connection")
                 clsRS = CreateObject("ADODB.Recordset")
                 lbln_ret = OpenConnection(clsCnt, CurrentPath("NTFSSAMain.lst", True))
@@ -113,7 +113,7 @@ Partial Module ReportHelpers
             End If
 
             If lbln_ret Then
-                If ADConnectionManager.BackEndDatabase = zBackEndDatabase.ACCESS_2007_DB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Single quotes are doubled for the SQL literal, e.g. O'Hara becomes
                     ' 'O''Hara'.
                     bln_AddToTable = OpenRecordSet(clsRS, "Select distinct * from tblADServers where [Domain Name]='" & Replace(str_DomainName, "'", "''") & "'", clsCnt, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
@@ -257,14 +257,14 @@ Partial Module ReportHelpers
                 End If
                 ' The recordset is closed with the helper that matches the back end that opened
                 ' it.
-                If ADConnectionManager.BackEndDatabase = zBackEndDatabase.ACCESS_2007_DB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(clsRS, True)
                 Else
                     CloseRecordsetEx(clsRS)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = zBackEndDatabase.ACCESS_2007_DB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(clsCnt)
             Else
                 CloseDBConnectionEx(clsCnt)

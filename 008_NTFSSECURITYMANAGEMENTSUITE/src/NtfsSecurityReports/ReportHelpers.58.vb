@@ -38,13 +38,13 @@ Partial Module ReportHelpers
 
         ' If the backend is neither MDB nor SQL Server, ssSQLSource stays empty and no table is
         ' queried.
-        If ADConnectionManager.BackEndDatabase = NTFS_BackEndDatabase.MDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             ssSQLSource = NTFS_MDB_COMPUTER_QUERY
 
         Else
 
-            If ADConnectionManager.BackEndDatabase = NTFS_BackEndDatabase.SQLSERVER Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 ssSQLSource = "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblServers]"
 
@@ -60,17 +60,17 @@ Partial Module ReportHelpers
 
         ' The domain is scanned only when the stored list has no rows for it. After that, the
         ' stored rows are reused.
-        If Not HasData(mssSearchString, IIf(ADConnectionManager.BackEndDatabase = NTFS_BackEndDatabase.MDB, mGlob.CurrentPath("NTFSSAMain.lst", True), ADConnectionManager.GetSQLDBName())) Then
+        If Not HasData(mssSearchString, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath("NTFSSAMain.lst", True), ADConnectionManager.GetSQLDBName())) Then
 
             ' Late-bound COM object, so its ProgID must be registered or CreateObject raises an
             ' error.
             SupportDll = CreateObject("NTFSSecSuiteSupport.ARKInfo")
 
             SupportDll.ErrorLogFileName = mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
-            If ADConnectionManager.BackEndDatabase = NTFS_BackEndDatabase.MDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 SupportDll.IsMDB = True
             Else
-                If ADConnectionManager.BackEndDatabase = NTFS_BackEndDatabase.SQLSERVER Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     SupportDll.IsMDB = False
                     ' "where 1=2" opens an empty recordset that still carries the table's columns,
                     ' for the support object to write through.
@@ -85,7 +85,7 @@ Partial Module ReportHelpers
             SupportDll.GetComputersInDomain(strDomainName, mGlob.CurrentPath("NTFSSAMain.lst", True), 0)
             ' Closed only after GetComputersInDomain returns, because the support object holds
             ' this recordset during the scan.
-            If ADConnectionManager.BackEndDatabase = NTFS_BackEndDatabase.SQLSERVER Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 CloseRecordsetEx(adoRecordset1)
                 CloseDBConnectionEx(DbConnection)
             End If
@@ -96,14 +96,14 @@ Partial Module ReportHelpers
 
         ' Queried again after any scan so that newly found computers are read. The loop below only
         ' moves forward, which matches the forward-only cursor.
-        If ADConnectionManager.BackEndDatabase = NTFS_BackEndDatabase.MDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             adoConn = CreateObject("ADODB.Connection")
             adoRs = CreateObject("ADODB.Recordset")
             OpenConnection(adoConn, mGlob.CurrentPath("NTFSSAMain.lst", True))
             OpenRecordSet(adoRs, "Select * from tblServers where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'", adoConn, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
 
         Else
-            If ADConnectionManager.BackEndDatabase = NTFS_BackEndDatabase.SQLSERVER Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If OpenDBConnectionEx(adoConn, ADConnectionManager.GetSQLDBName()) Then
                     mGlob.OpenRecordsetEx(adoConn, adoRs, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'")
                 End If
@@ -318,7 +318,7 @@ Partial Module ReportHelpers
 ' Reached on normal completion, on an empty result and after an error. The close routines are
 ' picked by backend.
 Exit_Sub:
-        If ADConnectionManager.BackEndDatabase = NTFS_BackEndDatabase.MDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(adoRs, True)
             CloseConnection(adoConn)
         Else

@@ -216,7 +216,7 @@ Partial Module ReportHelpers
                 lstrDomainName = AStr_DomainName
             End If
             lStrSQLTablesName = String.Empty
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackendDatabaseType.MainDBMSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 lStrSQLTablesName = "MainDB"
             End If
             Dim lBlnIsLocalBinding As Boolean = False
@@ -237,7 +237,7 @@ Partial Module ReportHelpers
                 ADConnectionManager.ShowStatusEnumeration("enumerate", ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, ADConnectionManager.IsLocalBinding, ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
                 AddNodesForEnterprise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
             Else
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackendDatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     DeleteTableRows("tblADServers", mGlob.CurrentPath("NTFSSAMain.lst", True), "[" & "Domain Name" & "]=" & Quotes(lstrDomainName))
                 Else
                     ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & lStrSQLTablesName & "tblADServers]", ADConnectionManager.GetSQLDBName, "[" & "Domain Name" & "]=" & Quotes(lstrDomainName))
@@ -291,7 +291,7 @@ Partial Module ReportHelpers
                 lstrDomainName = AStr_DomainName
             End If
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackendDatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 lCnDB = CreateObject("ADODB.Connection")
                 lRsDB = CreateObject("ADODB.Recordset")
                 lBlnFound = OpenConnection(lCnDB, mGlob.CurrentPath("NTFSSAMain.lst", True))
@@ -300,7 +300,7 @@ Partial Module ReportHelpers
             End If
 
             If lBlnFound Then
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackendDatabaseType.MSAccess Then   'AccessDB
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then   'AccessDB
                     ' Single quotes are doubled to keep the domain inside the SQL literal, so
                     ' O'Neil becomes 'O''Neil'.
                     lBlnRSOpen = OpenRecordSet(lRsDB, "Select * from tblADServers where [Domain Name]" & "=" & "'" & Replace(lstrDomainName, "'", "''") & "'", lCnDB, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
@@ -357,14 +357,14 @@ Partial Module ReportHelpers
 
                 ' The recordset is closed only when the connection opened. The connection close
                 ' below runs either way.
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackendDatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(lRsDB, True)
                 Else
                     CloseRecordsetEx(lRsDB)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackendDatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(lCnDB)
             Else
                 CloseDBConnectionEx(lCnDB)

@@ -17,7 +17,7 @@ Partial Module ReportHelpers
 		Dim Ado_Conn As Object
 		Dim Ado_Rs As Object
 		
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabase.AccessDB Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Ado_Conn = VB.CreateObject("ADODB.Connection")
             Ado_Rs = VB.CreateObject("ADODB.Recordset")
 
@@ -54,7 +54,7 @@ Err_Jmp:
 
             ' Backend is checked again so each object is closed by the helper family that opened
             ' it.
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabase.AccessDB Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(Ado_Rs, True)
             Else
                 CloseRecordsetEx(Ado_Rs)
@@ -63,7 +63,7 @@ Err_Jmp:
 
         If Ado_Conn IsNot Nothing Then
 
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabase.AccessDB Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(Ado_Conn)
             Else
                 CloseDBConnectionEx(Ado_Conn)

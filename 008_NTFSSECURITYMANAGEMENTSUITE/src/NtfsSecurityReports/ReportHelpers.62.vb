@@ -104,11 +104,11 @@ Partial Module ReportHelpers
             End If
             ' The argument before ColumnCount is 1 only when the back end is SQL and these
             ' settings do not support SQL export, otherwise 0.
-            objReports = New Pelvera.ReportServices.Main(gstrCurrentModuleName, gstrCurrentModuleShortName, gstrCurrentModuleVersion, CurrentPath("", True), CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), bEvalVerion, objExportSettings.ReportName, "", objappword, stBasicInfo1, RecCount, "HTML", If(ADConnectionManager.BackEndDatabase = BackEndDb.SQL AndAlso Not objExportSettings.IsSQLExportSupported, 1, 0), ColumnCount, licenseType, False)
+            objReports = New Pelvera.ReportServices.Main(gstrCurrentModuleName, gstrCurrentModuleShortName, gstrCurrentModuleVersion, CurrentPath("", True), CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), bEvalVerion, objExportSettings.ReportName, "", objappword, stBasicInfo1, RecCount, "HTML", If(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer AndAlso Not objExportSettings.IsSQLExportSupported, 1, 0), ColumnCount, licenseType, False)
 
             ' For the Access back end, each query in SQLQueryListExpEmail is exported separately.
             ' strQuery is used only when that list is empty.
-            If ADConnectionManager.BackEndDatabase = BackEndDb.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 If objExportSettings.SQLQueryListExpEmail.Count > 0 Then
                     For Each strQuerydt As String In objExportSettings.SQLQueryListExpEmail
                         If IsCompareData Then
@@ -324,7 +324,7 @@ Partial Module ReportHelpers
             End If
 
             Dim iStatus As Integer = 0
-            If ADConnectionManager.BackEndDatabase = BackEndDb.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 iStatus = MyMailer.ShowEmailDialogForMDB(MyMailer.MakeQueryForMultiple(lstQuery), strDBFullPath, True, objFontPropperty1, "Change Type", Nothing, Nothing, Nothing, True, objbgcolor, "Color Type", Legends, lstQuery, licenseType)
             Else
                 iStatus = MyMailer.ShowEmailDialog(MyMailer.MakeQueryForMultiple(lstQuery), ADConnectionManager.CurrentAuthMode, strDBFullPath, ADConnectionManager.SQLServerName,

@@ -131,7 +131,7 @@ Partial Module ReportHelpers
             intMailerStatus = 0
             ' Access passes the database file path and the query list, while SQL Server takes its
             ' connection details from ADConnectionManager.
-            If ADConnectionManager.BackEndDatabase = BackendDatabase.mdb Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 intMailerStatus = objMailer.ShowEmailDialogForMDB(objMailer.MakeQueryForMultiple(lstQuery), strDBFullPath, False, Nothing, "", Nothing, Nothing, Nothing, False, Nothing, "", "", lstQuery, strReportLicenseType)
             Else
                 intMailerStatus = objMailer.ShowEmailDialog(objMailer.MakeQueryForMultiple(lstQuery), ADConnectionManager.CurrentAuthMode, ADConnectionManager.GetSQLDBName, ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword, False, Nothing, "", Nothing, Nothing, Nothing, False, Nothing, "", "", strReportLicenseType)
@@ -266,7 +266,7 @@ Partial Module ReportHelpers
                     objMailer.AddReportHeader("Server ", strHostName)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = BackendDatabase.mdb Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 intMailerStatus = objMailer.ShowEmailDialogForMDB(strQuery, strDBFullPath, False, Nothing, "", Nothing, Nothing, Nothing, False, Nothing, "", "", Nothing, strReportLicenseType)
             Else
                 intMailerStatus = objMailer.ShowEmailDialog(strQuery, ADConnectionManager.CurrentAuthMode, ADConnectionManager.GetSQLDBName, ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword, False, Nothing, "", Nothing, Nothing, Nothing, False, Nothing, "", "", strReportLicenseType)
@@ -301,11 +301,11 @@ Partial Module ReportHelpers
         objRecordset = Nothing
 
         Try
-            If ADConnectionManager.BackEndDatabase = BackendDatabase.mdb Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConnection = CreateObject("ADODB.Connection")
                 DeleteTableRows("tblGrantAccountEnumerationInfo", strDBName, "[TaskName] = " & Quotes(strTaskName))
                 blnOpenConnection = OpenConnection(objConnection, strDBName)
-            ElseIf ADConnectionManager.BackEndDatabase = BackendDatabase.sql Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' On SQL Server the table name is prefixed with strResName inside brackets. For
                 ' example, "PermissionManager" gives
                 ' [PermissionManagertblGrantAccountEnumerationInfo].
@@ -318,13 +318,13 @@ Partial Module ReportHelpers
                 '---------------------------------------------------
                 'Open the tblGrantAccountEnumerationInfo table
                 '---------------------------------------------------
-                If ADConnectionManager.BackEndDatabase = BackendDatabase.mdb Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRecordset = CreateObject("ADODB.Recordset")
                     ' The "1=2" filter returns no rows, only the table's columns, which is all
                     ' AddNew needs. If the backend is neither mdb nor sql, nothing is opened and
                     ' nothing is written.
                     blnRet = OpenRecordSet(objRecordset, "Select * from [tblGrantAccountEnumerationInfo] where 1=2", objConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = BackendDatabase.sql Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     blnRet = OpenRecordsetEx(objConnection, objRecordset, "Select * from [" & strResName & "tblGrantAccountEnumerationInfo" & "] where 1=2")
                 End If
 
@@ -339,14 +339,14 @@ Partial Module ReportHelpers
                     objRecordset("WkServerName").Value = strWkServerName
                     objRecordset("WkDomainName").Value = strWkDomainName
                     objRecordset.Update()
-                    If ADConnectionManager.BackEndDatabase = BackendDatabase.mdb Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(objRecordset, True)
                     Else
                         CloseRecordsetEx(objRecordset)
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = BackendDatabase.mdb Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(objConnection)
                 Else
                     CloseDBConnectionEx(objConnection)
@@ -376,7 +376,7 @@ Partial Module ReportHelpers
         Dim LocalGrouptext As String = String.Empty
         Dim GlobalGrouptext As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = BackendDatabase.mdb Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConnection = CreateObject("ADODB.Connection")
                 blnOpenConnection = OpenConnection(objConnection, GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
@@ -384,7 +384,7 @@ Partial Module ReportHelpers
             End If
 
             If blnOpenConnection = True Then
-                If ADConnectionManager.BackEndDatabase = BackendDatabase.mdb Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRecordset = CreateObject("ADODB.Recordset")
                     blnRet = OpenRecordSet(objRecordset, "Select * from [tblGrantSearchReports] where [TaskName]=" & Quotes(ReportName), objConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -412,14 +412,14 @@ Partial Module ReportHelpers
                         GlobalGroup = IIf(GlobalGrouptext = "Y", True, False)
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = BackendDatabase.mdb Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(objRecordset, True)
                     Else
                         CloseRecordsetEx(objRecordset)
                     End If
 
                 End If
-                If ADConnectionManager.BackEndDatabase = BackendDatabase.mdb Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(objConnection)
                 Else
                     CloseDBConnectionEx(objConnection)

@@ -18,21 +18,21 @@ Partial Module ReportHelpers
         lstNameList = New List(Of String)
         Try
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSAccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 conThis = CreateObject("ADODB.Connection")
                 bOpenSuccess = OpenConnection(conThis, GObj_DataHandler.DbName([PERMISSION_MANAGER]))
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSSQLDatabase Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 bOpenSuccess = OpenDBConnectionEx(conThis, mGlob.NTFS_AUDITOR + "-" + My.Computer.Name)
             End If
 
             If bOpenSuccess = True Then
 
                 ' Open a record set with the account list for the task
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSAccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     rstTasks = CreateObject("ADODB.Recordset")
                     bRecordFound = OpenRecordSet(rstTasks, "Select * from [tblGrantAccountsList] where [TaskName] = " + Quotes(strReportName), conThis, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSSQLDatabase Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                     bRecordFound = mGlob.OpenRecordsetEx(conThis, rstTasks, "Select * from [PermissionManagertblGrantAccountsList] where [TaskName] = " + Quotes(strReportName))
                 End If
@@ -42,13 +42,13 @@ Partial Module ReportHelpers
                         rstTasks.MoveNext()
                     Loop
 
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSAccessDatabase Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rstTasks, True)
                     Else
                         CloseRecordsetEx(rstTasks)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSAccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(conThis)
                 Else
                     CloseDBConnectionEx(conThis)
@@ -78,7 +78,7 @@ Partial Module ReportHelpers
         Dim strName As String
         Try
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSAccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 conThis = CreateObject("ADODB.Connection")
                 bOpenSuccess = OpenConnection(conThis, GObj_DataHandler.DbName([PERMISSION_MANAGER]))
             Else
@@ -88,7 +88,7 @@ Partial Module ReportHelpers
             If bOpenSuccess = True Then
 
                 ' Open a record set with the task list for the user
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSAccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     rstTasks = CreateObject("ADODB.Recordset")
                     bRecordFound = OpenRecordSet(rstTasks, "Select * from [tblGrantSelectedAceTypes] where [TaskName]=" + Quotes(strTaskName), conThis, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
@@ -106,14 +106,14 @@ Partial Module ReportHelpers
                             rstTasks.Movenext()
                         Loop
                     End If
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSAccessDatabase Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rstTasks, True)
                     Else
                         CloseRecordsetEx(rstTasks)
                     End If
 
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSAccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(conThis)
                 Else
                     CloseDBConnectionEx(conThis)
@@ -143,7 +143,7 @@ Partial Module ReportHelpers
         Dim strName As String
         Try
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSAccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 conThis = CreateObject("ADODB.Connection")
                 bOpenSuccess = OpenConnection(conThis, GObj_DataHandler.DbName([PERMISSION_MANAGER]))
 
@@ -155,7 +155,7 @@ Partial Module ReportHelpers
             If bOpenSuccess = True Then
 
                 ' Open a record set with the task list for the user
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSAccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     rstTasks = CreateObject("ADODB.Recordset")
                     bRecordFound = OpenRecordSet(rstTasks, "Select * from [tblGrantSelectedPermissions] where [TaskName]=" + Quotes(strTaskName), conThis, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
@@ -174,13 +174,13 @@ Partial Module ReportHelpers
                         rstTasks.Movenext()
                     Loop
 
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSAccessDatabase Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rstTasks, True)
                     Else
                         CloseRecordsetEx(rstTasks)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSAccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(conThis)
                 Else
                     CloseDBConnectionEx(conThis)
@@ -209,7 +209,7 @@ Partial Module ReportHelpers
         Dim bRecordFound As Boolean = False
         Try
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSAccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 conThis = CreateObject("ADODB.Connection")
                 bOpenSuccess = OpenConnection(conThis, GObj_DataHandler.DbName([PERMISSION_MANAGER]))
             Else
@@ -218,7 +218,7 @@ Partial Module ReportHelpers
             If bOpenSuccess = True Then
 
                 ' Open a record set with the task list for the user
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSAccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     rstTasks = CreateObject("ADODB.Recordset")
                     bRecordFound = OpenRecordSet(rstTasks, "Select * from [tblGrantSelectedApplyontoOption] where [TaskName]=" + Quotes(strTaskName), conThis, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
@@ -233,13 +233,13 @@ Partial Module ReportHelpers
                             rstTasks.Movenext()
                         Loop
                     End If
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSAccessDatabase Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rstTasks, True)
                     Else
                         CloseRecordsetEx(rstTasks)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSAccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(conThis)
                 Else
                     CloseDBConnectionEx(conThis)
@@ -266,7 +266,7 @@ Partial Module ReportHelpers
         Dim bRecordFound As Boolean = False
         Try
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSAccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 conThis = CreateObject("ADODB.Connection")
                 bOpenSuccess = OpenConnection(conThis, GObj_DataHandler.DbName([PERMISSION_MANAGER]))
             Else
@@ -275,7 +275,7 @@ Partial Module ReportHelpers
             If bOpenSuccess = True Then
 
                 ' Open a record set with the task list for the user
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSAccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     rstTasks = CreateObject("ADODB.Recordset")
                     bRecordFound = OpenRecordSet(rstTasks, "Select * from [tblGrantSelectedApplyRules] where [TaskName]=" + Quotes(strTaskName), conThis, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
@@ -296,13 +296,13 @@ Partial Module ReportHelpers
                             rstTasks.Movenext()
                         Loop
                     End If
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSAccessDatabase Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rstTasks, True)
                     Else
                         CloseRecordsetEx(rstTasks)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSAccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(conThis)
                 Else
                     CloseDBConnectionEx(conThis)
@@ -330,7 +330,7 @@ Partial Module ReportHelpers
         Dim bRecordFound As Boolean = False
         Try
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSAccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 conThis = CreateObject("ADODB.Connection")
                 bOpenSuccess = OpenConnection(conThis, GObj_DataHandler.DbName([PERMISSION_MANAGER]))
             Else
@@ -339,7 +339,7 @@ Partial Module ReportHelpers
             If bOpenSuccess = True Then
 
                 ' Open a record set with the task list for the user
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSAccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     rstTasks = CreateObject("ADODB.Recordset")
                     bRecordFound = OpenRecordSet(rstTasks, "Select * from [tblGrantSharedFoldersList] where [TaskName]=" + Quotes(strTaskName), conThis, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
@@ -355,13 +355,13 @@ Partial Module ReportHelpers
                             rstTasks.Movenext()
                         Loop
                     End If
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSAccessDatabase Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rstTasks, True)
                     Else
                         CloseRecordsetEx(rstTasks)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseFormat.MSAccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(conThis)
                 Else
                     CloseDBConnectionEx(conThis)

@@ -36,7 +36,7 @@ Partial Friend Module ReportHelpers
         Try
             ' Every later open, close and table-name choice repeats this backend test, so the
             ' desktop and server branches must be kept in step when tables or helpers change.
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ConADO = CreateObject("ADODB.Connection")
                 Connect = OpenConnection(ConADO, GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
@@ -44,7 +44,7 @@ Partial Friend Module ReportHelpers
             End If
             If Connect Then
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsADO = CreateObject("ADODB.Recordset")
                     ' The desktop backend gets a forward-only cursor, so rows can be read only
                     ' once, front to back.
@@ -69,13 +69,13 @@ Partial Friend Module ReportHelpers
                         End While
                     End If
                     ' The recordset is closed before its connection, and only when it was opened.
-                    If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rsADO, True)
                     Else
                         CloseRecordsetEx(rsADO)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(ConADO)
                 Else
                     CloseDBConnectionEx(ConADO)
@@ -100,7 +100,7 @@ Partial Friend Module ReportHelpers
         Dim strUser As List(Of String)
 
         Try
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ConADO = CreateObject("ADODB.Connection")
                 Connect = OpenConnection(ConADO, GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
@@ -108,7 +108,7 @@ Partial Friend Module ReportHelpers
             End If
             If Connect Then
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsADO = CreateObject("ADODB.Recordset")
                     Open_Recordset = OpenRecordSet(rsADO, "Select * from [tblReplaceSelectedEntries] where [TaskName]=" & Quotes(strTaskName), ConADO, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -134,13 +134,13 @@ Partial Friend Module ReportHelpers
                             rsADO.Movenext()
                         End While
                     End If
-                    If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rsADO, True)
                     Else
                         CloseRecordsetEx(rsADO)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(ConADO)
                 Else
                     CloseDBConnectionEx(ConADO)
@@ -163,7 +163,7 @@ Partial Friend Module ReportHelpers
         Connect = False
         Dim Open_Recordset As Boolean = False
         Try
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ConADO = CreateObject("ADODB.Connection")
                 Connect = OpenConnection(ConADO, GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
@@ -171,7 +171,7 @@ Partial Friend Module ReportHelpers
             End If
             If Connect Then
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsADO = CreateObject("ADODB.Recordset")
                     Open_Recordset = OpenRecordSet(rsADO, "Select * from [tblReplaceSharedFoldersList] where [TaskName]=" & Quotes(strTaskName), ConADO, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -186,13 +186,13 @@ Partial Friend Module ReportHelpers
                             rsADO.Movenext()
                         End While
                     End If
-                    If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rsADO, True)
                     Else
                         CloseRecordsetEx(rsADO)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(ConADO)
                 Else
                     CloseDBConnectionEx(ConADO)
@@ -214,7 +214,7 @@ Partial Friend Module ReportHelpers
         Dim Open_Recordset As Boolean = False
         Dim Aces As String
         Try
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ConADO = CreateObject("ADODB.Connection")
                 Connect = OpenConnection(ConADO, GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
@@ -222,7 +222,7 @@ Partial Friend Module ReportHelpers
             End If
             If Connect Then
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsADO = CreateObject("ADODB.Recordset")
                     Open_Recordset = OpenRecordSet(rsADO, "Select * from [tblRevokeCentralPolicyDetails] where [TaskName]=" & Quotes(strTaskName), ConADO, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -238,13 +238,13 @@ Partial Friend Module ReportHelpers
                             rsADO.Movenext()
                         End While
                     End If
-                    If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rsADO, True)
                     Else
                         CloseRecordsetEx(rsADO)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(ConADO)
                 Else
                     CloseDBConnectionEx(ConADO)
@@ -266,7 +266,7 @@ Partial Friend Module ReportHelpers
         Connect = False
         Dim Open_Recordset As Boolean = False
         Try
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ConADO = CreateObject("ADODB.Connection")
                 Connect = OpenConnection(ConADO, GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
@@ -274,7 +274,7 @@ Partial Friend Module ReportHelpers
             End If
             If Connect Then
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsADO = CreateObject("ADODB.Recordset")
                     Open_Recordset = OpenRecordSet(rsADO, "Select * from [tblRevokeCAPOptions] where [TaskName]=" & Quotes(strTaskName), ConADO, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -291,13 +291,13 @@ Partial Friend Module ReportHelpers
                             rsADO.Movenext()
                         End While
                     End If
-                    If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rsADO, True)
                     Else
                         CloseRecordsetEx(rsADO)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(ConADO)
                 Else
                     CloseDBConnectionEx(ConADO)
@@ -318,7 +318,7 @@ Partial Friend Module ReportHelpers
         Connect = False
         Dim Open_Recordset As Boolean = False
         Try
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ConADO = CreateObject("ADODB.Connection")
                 Connect = OpenConnection(ConADO, GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
@@ -326,7 +326,7 @@ Partial Friend Module ReportHelpers
             End If
             If Connect Then
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsADO = CreateObject("ADODB.Recordset")
                     Open_Recordset = OpenRecordSet(rsADO, "Select * from [tblRevokeCAPSharedFoldersList] where [TaskName]=" & Quotes(strTaskName), ConADO, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -348,13 +348,13 @@ Partial Friend Module ReportHelpers
 
                         End While
                     End If
-                    If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rsADO, True)
                     Else
                         CloseRecordsetEx(rsADO)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(ConADO)
                 Else
                     CloseDBConnectionEx(ConADO)
@@ -379,7 +379,7 @@ Partial Friend Module ReportHelpers
         Dim Open_Recordset As Boolean = False
         Dim Aces As String
         Try
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ConADO = CreateObject("ADODB.Connection")
                 Connect = OpenConnection(ConADO, GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
@@ -387,7 +387,7 @@ Partial Friend Module ReportHelpers
             End If
             If Connect Then
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsADO = CreateObject("ADODB.Recordset")
                     Open_Recordset = OpenRecordSet(rsADO, "Select * from [tblCentralPolicyDetails] where [TaskName]=" & Quotes(strTaskName), ConADO, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -403,13 +403,13 @@ Partial Friend Module ReportHelpers
                             rsADO.Movenext()
                         End While
                     End If
-                    If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rsADO, True)
                     Else
                         CloseRecordsetEx(rsADO)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.BACKEND.ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(ConADO)
                 Else
                     CloseDBConnectionEx(ConADO)

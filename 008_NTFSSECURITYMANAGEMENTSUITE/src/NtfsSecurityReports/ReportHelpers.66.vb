@@ -17,14 +17,14 @@ Partial Module ReportHelpers
         Dim blnRs As Boolean = False
 
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GobjDbConn = CreateObject("ADODB.Connection") 'Open Connection
                 blnCn = OpenConnection(GobjDbConn, GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
                 blnCn = OpenDBConnectionEx(GobjDbConn, GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER))
             End If
             If blnCn = True Then
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     GobjRs = CreateObject("ADODB.Recordset")
                     blnRs = OpenRecordSet(GobjRs, "Select * from [tblApplyCAPSharedFoldersList] where [TaskName]=" & Quotes(strTaskName), GobjDbConn, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -43,13 +43,13 @@ Partial Module ReportHelpers
                             GobjRs.Movenext()
                         End While
                     End If
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(GobjRs)
                     Else
                         CloseRecordsetEx(GobjRs)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(GobjDbConn)
                 Else
                     CloseDBConnectionEx(GobjDbConn)
@@ -74,14 +74,14 @@ Partial Module ReportHelpers
         Dim blnRs As Boolean = False
 
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GobjDbConn = CreateObject("ADODB.Connection") 'Open Connection
                 blnCn = OpenConnection(GobjDbConn, Gobj_Manager_DataHandler.DbName(MANAGER_POWER_SEARCH))
             Else
                 blnCn = OpenDBConnectionEx(GobjDbConn, Gobj_Manager_DataHandler.SingleSQLDbName(MANAGER_POWER_SEARCH))
             End If
             If blnCn = True Then
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     GobjRs = CreateObject("ADODB.Recordset")
                     blnRs = OpenRecordSet(GobjRs, "Select * from [tblSharedFoldersList] where [TaskName]=" & Quotes(strTaskName), GobjDbConn, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -101,13 +101,13 @@ Partial Module ReportHelpers
                             GobjRs.Movenext()
                         End While
                     End If
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(GobjRs)
                     Else
                         CloseRecordsetEx(GobjRs)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(GobjDbConn)
                 Else
                     CloseDBConnectionEx(GobjDbConn)
@@ -127,14 +127,14 @@ Partial Module ReportHelpers
         Dim blnRs As Boolean = False
 
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GobjDbConn = CreateObject("ADODB.Connection") 'Open Connection
                 blnCn = OpenConnection(GobjDbConn, Gobj_Manager_DataHandler.DbName(MANAGER_POWER_SEARCH))
             Else
                 blnCn = OpenDBConnectionEx(GobjDbConn, Gobj_Manager_DataHandler.SingleSQLDbName(MANAGER_POWER_SEARCH))
             End If
             If blnCn = True Then
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     GobjRs = CreateObject("ADODB.Recordset")
                     blnRs = OpenRecordSet(GobjRs, "Select * from [tblSelectedAceTypes] where [TaskName]=" & Quotes(strTaskName), GobjDbConn, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -154,13 +154,13 @@ Partial Module ReportHelpers
                             GobjRs.Movenext()
                         End While
                     End If
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(GobjRs)
                     Else
                         CloseRecordsetEx(GobjRs)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(GobjDbConn)
                 Else
                     CloseDBConnectionEx(GobjDbConn)
@@ -184,14 +184,14 @@ Partial Module ReportHelpers
         Dim blnRs As Boolean = False
 
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GobjDbConn = CreateObject("ADODB.Connection") 'Open Connection
                 blnCn = OpenConnection(GobjDbConn, GObj_DataHandler.DbName(POWER_SEARCH))
             Else
                 blnCn = OpenDBConnectionEx(GobjDbConn, GObj_DataHandler.SingleSQLDbName(POWER_SEARCH))
             End If
             If blnCn = True Then
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     GobjRs = CreateObject("ADODB.Recordset")
                     blnRs = OpenRecordSet(GobjRs, "Select * from [tblSelectedAceTypes] where [TaskName]=" & Quotes(strTaskName), GobjDbConn, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -211,13 +211,13 @@ Partial Module ReportHelpers
                             GobjRs.Movenext()
                         End While
                     End If
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(GobjRs)
                     Else
                         CloseRecordsetEx(GobjRs)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(GobjDbConn)
                 Else
                     CloseDBConnectionEx(GobjDbConn)
@@ -245,14 +245,14 @@ Partial Module ReportHelpers
         Dim GlobalGroup1 As String = String.Empty
 
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GobjDbConn = CreateObject("ADODB.Connection") 'Open Connection
                 blnCn = OpenConnection(GobjDbConn, GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
                 blnCn = OpenDBConnectionEx(GobjDbConn, GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER))
             End If
             If blnCn = True Then
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     GobjRs = CreateObject("ADODB.Recordset")
                     blnRs = OpenRecordSet(GobjRs, "Select * from [tblCopySearchReports] where [TaskName]=" & Quotes(ReportName), GobjDbConn, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -271,13 +271,13 @@ Partial Module ReportHelpers
                         LocalGroup = IIf(LocalGroup1 = "Y", True, False)
                         GlobalGroup = IIf(GlobalGroup1 = "Y", True, False)
                     End If
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(GobjRs)
                     Else
                         CloseRecordsetEx(GobjRs)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(GobjDbConn)
                 Else
                     CloseDBConnectionEx(GobjDbConn)

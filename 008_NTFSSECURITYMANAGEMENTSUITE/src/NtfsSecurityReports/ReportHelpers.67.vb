@@ -20,19 +20,19 @@ Partial Module ReportHelpers
         Try
             ' A backend that is neither Access nor SQL Server leaves the connection flag False,
             ' and the empty list is returned.
-            If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 _ObjConection = CreateObject("ADODB.Connection")
                 _IsDbConnected = OpenConnection(_ObjConection, GObj_DataHandler.DbName(PERMISSION_MANAGER))
-            ElseIf ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.SQLSERVER Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' Here the SQL Server connection is named from NTFS_AUDITOR and the machine name,
                 ' while the folder helpers below use SingleSQLDbName.
                 _IsDbConnected = OpenDBConnectionEx(_ObjConection, NTFS_AUDITOR & "-" & My.Computer.Name)
             End If
             If _IsDbConnected = True Then
-                If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     _ObjRecordset = CreateObject("ADODB.Recordset")
                     _IsRecordsetOpened = OpenRecordSet(_ObjRecordset, "Select * from [tblCopyCheckedAccounts] where [TaskName] = " & Quotes(strReportName), _ObjConection, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.SQLSERVER Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     _IsRecordsetOpened = OpenRecordsetEx(_ObjConection, _ObjRecordset, "Select * from [PermissionManagertblCopyCheckedAccounts] where [TaskName] = " & Quotes(strReportName))
                 End If
                 If _IsRecordsetOpened Then
@@ -52,13 +52,13 @@ Partial Module ReportHelpers
                     Loop
                     ' Each recordset and connection is closed by the helper for the backend that
                     ' opened it.
-                    If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MSACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(_ObjRecordset)
                     Else
                         CloseRecordsetEx(_ObjRecordset)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(_ObjConection)
                 Else
                     CloseDBConnectionEx(_ObjConection)
@@ -83,14 +83,14 @@ Partial Module ReportHelpers
         Dim _IsDbConnected As Boolean = False
         Dim _IsRecordsetOpened As Boolean = False
         Try
-            If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 _ObjConection = CreateObject("ADODB.Connection")
                 _IsDbConnected = OpenConnection(_ObjConection, GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
                 _IsDbConnected = OpenDBConnectionEx(_ObjConection, GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER))
             End If
             If _IsDbConnected = True Then
-                If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     _ObjRecordset = CreateObject("ADODB.Recordset")
                     _IsRecordsetOpened = OpenRecordSet(_ObjRecordset, "Select * from [tblCopySourceFoldersList] where [TaskName]=" & Quotes(strTaskName), _ObjConection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -108,13 +108,13 @@ Partial Module ReportHelpers
                             _ObjRecordset.Movenext()
                         Loop
                     End If
-                    If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MSACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(_ObjRecordset)
                     Else
                         CloseRecordsetEx(_ObjRecordset)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(_ObjConection)
                 Else
                     CloseDBConnectionEx(_ObjConection)
@@ -137,14 +137,14 @@ Partial Module ReportHelpers
         Dim _IsRecordsetOpened As Boolean = False
         Dim _intIndex As Integer = 0
         Try
-            If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 _ObjConection = CreateObject("ADODB.Connection")
                 _IsDbConnected = OpenConnection(_ObjConection, GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
                 _IsDbConnected = OpenDBConnectionEx(_ObjConection, GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER))
             End If
             If _IsDbConnected = True Then
-                If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     _ObjRecordset = CreateObject("ADODB.Recordset")
                     _IsRecordsetOpened = OpenRecordSet(_ObjRecordset, "Select * from [tblCopyShareIndex] where [TaskName]=" & Quotes(strTaskName), _ObjConection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -165,13 +165,13 @@ Partial Module ReportHelpers
                     ' past the end, or an empty list, throws; the catch logs it and SourceName
                     ' keeps the value passed in.
                     SourceName = lstItems(_intIndex).ToString
-                    If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MSACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(_ObjRecordset)
                     Else
                         CloseRecordsetEx(_ObjRecordset)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(_ObjConection)
                 Else
                     CloseDBConnectionEx(_ObjConection)
@@ -193,14 +193,14 @@ Partial Module ReportHelpers
         Dim _IsDbConnected As Boolean = False
         Dim _IsRecordsetOpened As Boolean = False
         Try
-            If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 _ObjConection = CreateObject("ADODB.Connection")
                 _IsDbConnected = OpenConnection(_ObjConection, GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
                 _IsDbConnected = OpenDBConnectionEx(_ObjConection, GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER))
             End If
             If _IsDbConnected = True Then
-                If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     _ObjRecordset = CreateObject("ADODB.Recordset")
                     _IsRecordsetOpened = OpenRecordSet(_ObjRecordset, "Select * from [tblCopyTargetFoldersList] where [TaskName]=" & Quotes(strTaskName), _ObjConection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -215,13 +215,13 @@ Partial Module ReportHelpers
                             _ObjRecordset.Movenext()
                         Loop
                     End If
-                    If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MSACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(_ObjRecordset)
                     Else
                         CloseRecordsetEx(_ObjRecordset)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BACKEND_DATABASE.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(_ObjConection)
                 Else
                     CloseDBConnectionEx(_ObjConection)

@@ -26,7 +26,7 @@ Partial Module ReportHelpers
         Dim mConnStatus As Boolean = False
         Dim isOpen As Boolean = False
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mConnection = CreateObject("ADODB.Connection")
                 mConnStatus = OpenConnection(mConnection, GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
@@ -34,7 +34,7 @@ Partial Module ReportHelpers
             End If
 
             If mConnStatus = True Then
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     mRecordset = CreateObject("ADODB.Recordset")
                     ' The Access tables have plain names; the SQL Server tables below carry a
                     ' "PermissionManager" prefix. Keep both names in step when renaming a table.
@@ -66,7 +66,7 @@ Partial Module ReportHelpers
                     End If
                     ' The recordset is closed only when it was opened. The close routine must
                     ' match the backend that opened it.
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(mRecordset, True)
                     Else
                         CloseRecordsetEx(mRecordset)
@@ -74,7 +74,7 @@ Partial Module ReportHelpers
                 End If
                 ' Reached whenever the connection opened, even when the query failed, so the
                 ' connection is not left open on that path.
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(mConnection)
                 Else
                     CloseDBConnectionEx(mConnection)
@@ -106,7 +106,7 @@ Partial Module ReportHelpers
         Dim val As String
         Dim val1 As String
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mConnection = CreateObject("ADODB.Connection")
                 mConnStatus = OpenConnection(mConnection, GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
@@ -114,7 +114,7 @@ Partial Module ReportHelpers
             End If
 
             If mConnStatus = True Then
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     mRecordset = CreateObject("ADODB.Recordset")
                     isOpen = OpenRecordSet(mRecordset, "Select * from [tblReplaceSearchStringlist] where [TaskName]=" & Quotes(strTaskName), mConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -154,13 +154,13 @@ Partial Module ReportHelpers
 
 
                     End If
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(mRecordset, True)
                     Else
                         CloseRecordsetEx(mRecordset)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(mConnection)
                 Else
                     CloseDBConnectionEx(mConnection)
@@ -187,7 +187,7 @@ Partial Module ReportHelpers
         Dim mConnStatus As Boolean = False
         Dim isOpen As Boolean = False
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mConnection = CreateObject("ADODB.Connection")
                 mConnStatus = OpenConnection(mConnection, GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
@@ -195,7 +195,7 @@ Partial Module ReportHelpers
             End If
 
             If mConnStatus = True Then
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     mRecordset = CreateObject("ADODB.Recordset")
                     isOpen = OpenRecordSet(mRecordset, "Select * from [tblReplaceoptions] where [TaskName]=" & Quotes(strTaskName), mConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -211,13 +211,13 @@ Partial Module ReportHelpers
 
 
                     End If
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(mRecordset, True)
                     Else
                         CloseRecordsetEx(mRecordset)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(mConnection)
                 Else
                     CloseDBConnectionEx(mConnection)
@@ -251,7 +251,7 @@ Partial Module ReportHelpers
         Dim mConnStatus As Boolean = False
         Dim isOpen As Boolean = False
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mConnection = CreateObject("ADODB.Connection")
                 mConnStatus = OpenConnection(mConnection, GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
@@ -259,7 +259,7 @@ Partial Module ReportHelpers
             End If
 
             If mConnStatus = True Then
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     mRecordset = CreateObject("ADODB.Recordset")
                     isOpen = OpenRecordSet(mRecordset, "Select * from [tblRevokeoptions] where [TaskName]=" & Quotes(strTaskName), mConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -281,13 +281,13 @@ Partial Module ReportHelpers
                         Loop
 
                     End If
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(mRecordset, True)
                     Else
                         CloseRecordsetEx(mRecordset)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(mConnection)
                 Else
                     CloseDBConnectionEx(mConnection)

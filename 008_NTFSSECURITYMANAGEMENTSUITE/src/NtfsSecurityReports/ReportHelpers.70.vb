@@ -29,7 +29,7 @@ Partial Module ReportHelpers
         Try
             ' Access needs a late-bound ADODB connection created here. Any other backend goes
             ' through OpenDBConnectionEx, which is handed a Nothing cnDB.
-            If (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.Access) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 cnDB = CreateObject("ADODB.Connection")
                 'Open connection to database.
                 blnRet = OpenConnection(cnDB, StartupModule.GObj_DataHandler.DbName(PERMISSION_MANAGER))
@@ -40,13 +40,13 @@ Partial Module ReportHelpers
             ' The connection is closed only when opening it succeeded, and the recordset only when
             ' opening it succeeded.
             If (blnRet) Then
-                If (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     rsDB = CreateObject("ADODB.Recordset")
                     ' Both filters must match, so a task saved for several servers returns only
                     ' this server's rows. Rows are added in recordset order and duplicates are
                     ' kept.
                     blnOpen = OpenRecordSet(rsDB, "Select * from [tblRevokeAccountsList] where [TaskName] = " & Quotes(strTaskName) & "and [ServerName] = " & Quotes(strsharename), cnDB, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
-                ElseIf (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.SqlServer) Then
+                ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                     blnOpen = mGlob.OpenRecordsetEx(cnDB, rsDB, "Select * from [PermissionManagertblRevokeAccountsList] where [TaskName] = " & Quotes(strTaskName) & "and [ServerName] = " & Quotes(strsharename))
                 End If
                 If (blnOpen) Then
@@ -54,13 +54,13 @@ Partial Module ReportHelpers
                         lstItems.Add(rsDB("Account Name").Value)
                         rsDB.MoveNext()
                     End While
-                    If (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.Access) Then
+                    If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                         CloseRecordset(rsDB)
                     Else
                         CloseRecordsetEx(rsDB)
                     End If
                 End If
-                If (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     CloseConnection(cnDB)
                 Else
                     CloseDBConnectionEx(cnDB)
@@ -85,21 +85,21 @@ Partial Module ReportHelpers
         Dim lstItems As List(Of String) = New List(Of String)
 
         Try
-            If (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.Access) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 cnDB = CreateObject("ADODB.Connection")
                 'Open connection to database.
                 blnRet = OpenConnection(cnDB, StartupModule.GObj_DataHandler.DbName(PERMISSION_MANAGER))
-            ElseIf (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.SqlServer) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                 ' Opens the store named from NTFS_AUDITOR plus the local machine name, for example
                 ' "<value>-PC01", not the SingleSQLDbName store used by GetRevokedShareAccount.
                 blnRet = OpenDBConnectionEx(cnDB, mGlob.NTFS_AUDITOR & "-" & My.Computer.Name)
             End If
 
             If (blnRet) Then
-                If (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     rsDB = CreateObject("ADODB.Recordset")
                     blnOpen = OpenRecordSet(rsDB, "Select * from [tblRevokeAccountsList] where [TaskName] = " & Quotes(strReportName), cnDB, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
-                ElseIf (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.SqlServer) Then
+                ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                     blnOpen = (mGlob.OpenRecordsetEx(cnDB, rsDB, "Select * from [PermissionManagertblRevokeAccountsList] where [TaskName] = " & Quotes(strReportName)))
                 End If
                 If (blnOpen) Then
@@ -107,13 +107,13 @@ Partial Module ReportHelpers
                         lstItems.Add(rsDB("Account Name").Value)
                         rsDB.MoveNext()
                     End While
-                    If (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.Access) Then
+                    If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                         CloseRecordset(rsDB)
                     Else
                         CloseRecordsetEx(rsDB)
                     End If
                 End If
-                If (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     CloseConnection(cnDB)
                 Else
                     CloseDBConnectionEx(cnDB)
@@ -141,7 +141,7 @@ Partial Module ReportHelpers
         Dim blnOpen As Boolean = False
 
         Try
-            If (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.Access) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 cnDB = CreateObject("ADODB.Connection")
                 'Open connection to database.
                 blnRet = OpenConnection(cnDB, StartupModule.GObj_DataHandler.DbName(PERMISSION_MANAGER))
@@ -150,7 +150,7 @@ Partial Module ReportHelpers
             End If
 
             If (blnRet) Then
-                If (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     rsDB = CreateObject("ADODB.Recordset")
                     blnOpen = OpenRecordSet(rsDB, "Select * from [tblRevokeSelectedOrphanedSIDs] where [TaskName]=" & Quotes(strTaskName), cnDB, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -170,13 +170,13 @@ Partial Module ReportHelpers
                         End If
                         rsDB.Movenext()
                     End While
-                    If (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.Access) Then
+                    If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                         CloseRecordset(rsDB)
                     Else
                         CloseRecordsetEx(rsDB)
                     End If
                 End If
-                If (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     CloseConnection(cnDB)
                 Else
                     CloseDBConnectionEx(cnDB)
@@ -203,19 +203,19 @@ Partial Module ReportHelpers
         Dim lstItems As List(Of String) = New List(Of String)
 
         Try
-            If (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.Access) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 cnDB = CreateObject("ADODB.Connection")
                 'Open connection to database.
                 blnRet = OpenConnection(cnDB, StartupModule.GObj_DataHandler.DbName(PERMISSION_MANAGER))
-            ElseIf (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.SqlServer) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                 blnRet = OpenDBConnectionEx(cnDB, mGlob.NTFS_AUDITOR & "-" & My.Computer.Name)
             End If
 
             If (blnRet) Then
-                If (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     rsDB = CreateObject("ADODB.Recordset")
                     blnOpen = OpenRecordSet(rsDB, "Select * from [tblReplaceAccountsList] where [TaskName] = " & Quotes(strReportName), cnDB, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
-                ElseIf (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.SqlServer) Then
+                ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                     blnOpen = (mGlob.OpenRecordsetEx(cnDB, rsDB, "Select * from [PermissionManagertblReplaceAccountsList] where [TaskName] = " & Quotes(strReportName)))
                 End If
                 If (blnOpen) Then
@@ -223,13 +223,13 @@ Partial Module ReportHelpers
                         lstItems.Add(rsDB("Account Name").Value)
                         rsDB.MoveNext()
                     End While
-                    If (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.Access) Then
+                    If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                         CloseRecordset(rsDB)
                     Else
                         CloseRecordsetEx(rsDB)
                     End If
                 End If
-                If (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     CloseConnection(cnDB)
                 Else
                     CloseDBConnectionEx(cnDB)
@@ -256,19 +256,19 @@ Partial Module ReportHelpers
         Dim lstItems As List(Of String) = New List(Of String)
 
         Try
-            If (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.Access) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 cnDB = CreateObject("ADODB.Connection")
                 'Open connection to database.
                 blnRet = OpenConnection(cnDB, StartupModule.GObj_DataHandler.DbName(PERMISSION_MANAGER))
-            ElseIf (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.SqlServer) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                 blnRet = OpenDBConnectionEx(cnDB, mGlob.NTFS_AUDITOR & "-" & My.Computer.Name)
             End If
 
             If (blnRet) Then
-                If (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     rsDB = CreateObject("ADODB.Recordset")
                     blnOpen = OpenRecordSet(rsDB, "Select * from [tblReplaceUserAccountsList] where [TaskName] = " & Quotes(strReportName), cnDB, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
-                ElseIf (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.SqlServer) Then
+                ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                     blnOpen = (mGlob.OpenRecordsetEx(cnDB, rsDB, "Select * from [PermissionManagertblReplaceUserAccountsList] where [TaskName] = " & Quotes(strReportName)))
                 End If
                 If (blnOpen) Then
@@ -276,13 +276,13 @@ Partial Module ReportHelpers
                         lstItems.Add(rsDB("Account Name").Value)
                         rsDB.MoveNext()
                     End While
-                    If (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.Access) Then
+                    If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                         CloseRecordset(rsDB)
                     Else
                         CloseRecordsetEx(rsDB)
                     End If
                 End If
-                If (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     CloseConnection(cnDB)
                 Else
                     CloseDBConnectionEx(cnDB)
@@ -316,7 +316,7 @@ Partial Module ReportHelpers
         Dim strGlobalGroup As String = String.Empty
 
         Try
-            If (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.Access) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 cnDB = CreateObject("ADODB.Connection")
                 'Open connection to database.
                 blnRet = OpenConnection(cnDB, StartupModule.GObj_DataHandler.DbName(PERMISSION_MANAGER))
@@ -325,7 +325,7 @@ Partial Module ReportHelpers
             End If
 
             If (blnRet) Then
-                If (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     rsDB = CreateObject("ADODB.Recordset")
                     blnOpen = OpenRecordSet(rsDB, "Select * from [tblReplaceSearchReports] where [TaskName]=" & Quotes(ReportName), cnDB, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -348,13 +348,13 @@ Partial Module ReportHelpers
                         LocalGroup = IIf(strLocalGroup = "Y", True, False)
                         GlobalGroup = IIf(strGlobalGroup = "Y", True, False)
                     End If
-                    If (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.Access) Then
+                    If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                         CloseRecordset(rsDB)
                     Else
                         CloseRecordsetEx(rsDB)
                     End If
                 End If
-                If (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     CloseConnection(cnDB)
                 Else
                     CloseDBConnectionEx(cnDB)

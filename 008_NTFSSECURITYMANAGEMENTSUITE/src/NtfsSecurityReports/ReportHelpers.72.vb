@@ -26,7 +26,7 @@ Partial Module ReportHelpers
 
 
 
-            If ADConnectionManager.BackEndDatabase = BackEndDB.MS_Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 con = CreateObject("ADODB.Connection")
                 blnOpenCon = OpenConnection(con, GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
@@ -34,7 +34,7 @@ Partial Module ReportHelpers
             End If
 
             If blnOpenCon = True Then
-                If ADConnectionManager.BackEndDatabase = BackEndDB.MS_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rst = CreateObject("ADODB.Recordset")
                     blnOpenRecordset = OpenRecordSet(rst, "Select * from [tblRevokeSharedFoldersList] where [TaskName]=" & Quotes(strTaskName), con, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -64,9 +64,9 @@ Partial Module ReportHelpers
                     ' Access and SQL Server use different close helpers, and each must match the
                     ' helper that opened the recordset. The recordset is closed only if it was
                     ' opened.
-                    If ADConnectionManager.BackEndDatabase = BackEndDB.MS_Access Then CloseRecordset(rst, True) Else CloseRecordsetEx(rst)
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then CloseRecordset(rst, True) Else CloseRecordsetEx(rst)
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDB.MS_Access Then CloseConnection(con) Else CloseDBConnectionEx(con)
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then CloseConnection(con) Else CloseDBConnectionEx(con)
             End If
 
         Catch ex As Exception
@@ -246,7 +246,7 @@ Partial Module ReportHelpers
                 Next
             End If
 
-            If ADConnectionManager.BackEndDatabase = BackEndDB.MS_Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' The delete runs on its own, before the connection below opens. If that open
                 ' fails, the matching rows are already gone and no new row replaces them.
                 Call DeleteTableRows("tblViewReport", GObj_DataHandler.DbName("ViewReport"), "[TaskName] = ViewReport")
@@ -260,7 +260,7 @@ Partial Module ReportHelpers
             End If
 
             If blnOpenCon = True Then
-                If ADConnectionManager.BackEndDatabase = BackEndDB.MS_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rst = CreateObject("ADODB.Recordset")
                     ' The condition 1=2 matches no row, so the open returns an empty recordset. It
                     ' is used only to get the table's columns for AddNew.
@@ -285,9 +285,9 @@ Partial Module ReportHelpers
                         rst.Update()
                     End If
                     ' The recordset is closed before the connection below, in both back ends.
-                    If ADConnectionManager.BackEndDatabase = BackEndDB.MS_Access Then CloseRecordset(rst, True) Else CloseRecordsetEx(rst)
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then CloseRecordset(rst, True) Else CloseRecordsetEx(rst)
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDB.MS_Access Then CloseConnection(con) Else CloseDBConnectionEx(con)
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then CloseConnection(con) Else CloseDBConnectionEx(con)
             End If
 
         Catch ex As Exception
@@ -378,7 +378,7 @@ Partial Module ReportHelpers
                 Next
             End If
 
-            If ADConnectionManager.BackEndDatabase = BackEndDB.MS_Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call DeleteTableRows("tblViewReport", GObj_DataHandler.DbName("ViewReport"), "[TaskName] = ViewReport")
                 con = CreateObject("ADODB.Connection")
                 blnOpenCon = OpenConnection(con, GObj_DataHandler.DbName("ViewReport"))
@@ -388,7 +388,7 @@ Partial Module ReportHelpers
             End If
 
             If blnOpenCon = True Then
-                If ADConnectionManager.BackEndDatabase = BackEndDB.MS_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rst = CreateObject("ADODB.Recordset")
                     blnOpenRecordset = OpenRecordSet(rst, "Select * from [tblViewReport] where 1=2", con, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -410,10 +410,10 @@ Partial Module ReportHelpers
                         rst("Task Status") = strstatus
                         rst.Update()
                     End If
-                    If ADConnectionManager.BackEndDatabase = BackEndDB.MS_Access Then CloseRecordset(rst, True) Else CloseRecordsetEx(rst)
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then CloseRecordset(rst, True) Else CloseRecordsetEx(rst)
                 End If
 
-                If ADConnectionManager.BackEndDatabase = BackEndDB.MS_Access Then CloseConnection(con) Else CloseDBConnectionEx(con)
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then CloseConnection(con) Else CloseDBConnectionEx(con)
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "AddCopyAccountReport")

@@ -130,7 +130,7 @@ Partial Module ReportHelpers
             ' Access and SQL Server use different table names (tblViewReport and
             ' ViewReporttblViewReport) and different open/close helpers. Every branch on
             ' BackEndDatabase in this method has to stay in step.
-            If ADConnectionManager.BackEndDatabase = SupportedBackEnd.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 DeleteTableRows("tblViewReport", StartupModule.GObj_DataHandler.DbName("ViewReport"), "[TaskName] = ViewReport")
                 cnConnection = CreateObject("ADODB.Connection")
                 blnOpenConnection = OpenConnection(cnConnection, StartupModule.GObj_DataHandler.DbName("ViewReport"))
@@ -139,7 +139,7 @@ Partial Module ReportHelpers
                 blnOpenConnection = OpenDBConnectionEx(cnConnection, StartupModule.GObj_DataHandler.SingleSQLDbName("ViewReport"))
             End If
             If blnOpenConnection = True Then
-                If ADConnectionManager.BackEndDatabase = SupportedBackEnd.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsRecordSet = CreateObject("ADODB.Recordset")
                     ' The "1=2" filter returns no rows. It opens an empty recordset that has the
                     ' table's columns, so AddNew can add one row without reading existing data.
@@ -164,13 +164,13 @@ Partial Module ReportHelpers
                     End If
                     ' The recordset is closed only when it was opened. The connection is closed
                     ' whenever it was opened, even if the recordset failed.
-                    If ADConnectionManager.BackEndDatabase = SupportedBackEnd.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rsRecordSet, True)
                     Else
                         CloseRecordsetEx(rsRecordSet)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = SupportedBackEnd.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(cnConnection)
                 Else
                     CloseDBConnectionEx(cnConnection)
@@ -199,7 +199,7 @@ Partial Module ReportHelpers
         Try
             Dim dtReportName As Date = Date.Now
             strDescription = String.Format(dtReportName.ToString("G", System.Globalization.CultureInfo.InvariantCulture))
-            If ADConnectionManager.BackEndDatabase = SupportedBackEnd.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 DeleteTableRows("tblViewReport", StartupModule.GObj_DataHandler.DbName("ViewReport"), "[TaskName] = ViewReport")
                 cnConnection = CreateObject("ADODB.Connection")
                 blnOpenConnection = OpenConnection(cnConnection, StartupModule.GObj_DataHandler.DbName("ViewReport"))
@@ -208,7 +208,7 @@ Partial Module ReportHelpers
                 blnOpenConnection = OpenDBConnectionEx(cnConnection, StartupModule.GObj_DataHandler.SingleSQLDbName("ViewReport"))
             End If
             If blnOpenConnection = True Then
-                If ADConnectionManager.BackEndDatabase = SupportedBackEnd.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsRecordSet = CreateObject("ADODB.Recordset")
                     blnOpenRecordSet = OpenRecordSet(rsRecordSet, "Select * from [tblViewReport] where 1=2", cnConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -234,13 +234,13 @@ Partial Module ReportHelpers
                         rsRecordSet("Task Status") = Status
                         rsRecordSet.Update()
                     End If
-                    If ADConnectionManager.BackEndDatabase = SupportedBackEnd.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rsRecordSet, True)
                     Else
                         CloseRecordsetEx(rsRecordSet)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = SupportedBackEnd.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(cnConnection)
                 Else
                     CloseDBConnectionEx(cnConnection)
@@ -265,14 +265,14 @@ Partial Module ReportHelpers
         Dim ChkSubFolders As String = String.Empty
         Dim Applyonto As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = SupportedBackEnd.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 cnCAPReports = CreateObject("ADODB.Connection")
                 blnOpenConnection = OpenConnection(cnCAPReports, StartupModule.GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
                 blnOpenConnection = OpenDBConnectionEx(cnCAPReports, StartupModule.GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER))
             End If
             If blnOpenConnection = True Then
-                If ADConnectionManager.BackEndDatabase = SupportedBackEnd.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsCAPReports = CreateObject("ADODB.Recordset")
                     ' Only the first matching row is read. If no row matches, reading its fields
                     ' raises an error, which is logged and swallowed.
@@ -289,14 +289,14 @@ Partial Module ReportHelpers
                         ShareProfileName = rsCAPReports("ShareProfile").value.ToString
                         User = IIf(ChkSubFolders = "Y", True, False)
                     End If
-                    If ADConnectionManager.BackEndDatabase = SupportedBackEnd.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rsCAPReports, True)
                     Else
                         CloseRecordsetEx(rsCAPReports)
                     End If
 
                 End If
-                If ADConnectionManager.BackEndDatabase = SupportedBackEnd.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(cnCAPReports)
                 Else
                     CloseDBConnectionEx(cnCAPReports)
@@ -319,14 +319,14 @@ Partial Module ReportHelpers
         Dim ChkSubFolders As String = String.Empty
         Dim Applyonto As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = SupportedBackEnd.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 cnCAPReports = CreateObject("ADODB.Connection")
                 blnOpenConnection = OpenConnection(cnCAPReports, StartupModule.GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
                 blnOpenConnection = OpenDBConnectionEx(cnCAPReports, StartupModule.GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER))
             End If
             If blnOpenConnection = True Then
-                If ADConnectionManager.BackEndDatabase = SupportedBackEnd.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsCAPReports = CreateObject("ADODB.Recordset")
                     ' Only the first matching row is read. If no row matches, the field reads fail
                     ' and the error is only logged.
@@ -343,14 +343,14 @@ Partial Module ReportHelpers
                         ShareProfileName = rsCAPReports("ShareProfile").value.ToString
                         User = IIf(ChkSubFolders = "Y", True, False)
                     End If
-                    If ADConnectionManager.BackEndDatabase = SupportedBackEnd.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rsCAPReports, True)
                     Else
                         CloseRecordsetEx(rsCAPReports)
                     End If
 
                 End If
-                If ADConnectionManager.BackEndDatabase = SupportedBackEnd.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(cnCAPReports)
                 Else
                     CloseDBConnectionEx(cnCAPReports)

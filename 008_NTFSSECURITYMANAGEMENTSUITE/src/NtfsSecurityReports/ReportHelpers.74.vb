@@ -60,7 +60,7 @@ Partial Module ReportHelpers
 
                 Next
             End If
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' Rows matching this criterion are removed before the new row is added. The Access
                 ' and SQL branches must keep the same criterion so both back ends hold the same
                 ' history.
@@ -73,7 +73,7 @@ Partial Module ReportHelpers
             End If
 
             If DbOpen = True Then
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Objrs = CreateObject("ADODB.Recordset")
                     ' The "where 1=2" filter returns no rows. The recordset is opened only to get
                     ' the table's columns, so AddNew can append one row without loading the
@@ -102,14 +102,14 @@ Partial Module ReportHelpers
 
                     ' The recordset and connection must be closed with the helpers of the back end
                     ' that opened them.
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(Objrs, True)
                     Else
                         CloseRecordsetEx(Objrs)
                     End If
 
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(Objcon)
                 Else
                     CloseDBConnectionEx(Objcon)
@@ -170,7 +170,7 @@ Partial Module ReportHelpers
 
                 Next
             End If
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 DeleteTableRows("tblCAPHistory", GObj_DataHandler.DbName("ViewReport"), "[TaskName] = ViewReport")
                 Objcon = CreateObject("ADODB.Connection")
                 DbOpen = OpenConnection(Objcon, GObj_DataHandler.DbName("ViewReport"))
@@ -180,7 +180,7 @@ Partial Module ReportHelpers
             End If
 
             If DbOpen = True Then
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Objrs = CreateObject("ADODB.Recordset")
                     Recordset = OpenRecordSet(Objrs, "Select * from [tblCAPHistory] where 1=2", Objcon, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -204,14 +204,14 @@ Partial Module ReportHelpers
                         Objrs.Update()
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(Objrs, True)
                     Else
                         CloseRecordsetEx(Objrs)
                     End If
 
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(Objcon)
                 Else
                     CloseDBConnectionEx(Objcon)
@@ -427,7 +427,7 @@ Partial Module ReportHelpers
         Dim htSaveReport As New Dictionary(Of String, String)
 
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Objcon = CreateObject("ADODB.Connection")
                 DbOpen = OpenConnection(Objcon, GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
@@ -436,7 +436,7 @@ Partial Module ReportHelpers
 
 
             If DbOpen = True Then
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Objrs = CreateObject("ADODB.Recordset")
                     Recordset = OpenRecordSet(Objrs, "Select * from [tblGrantSearchReports]", Objcon, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -460,14 +460,14 @@ Partial Module ReportHelpers
                         Objrs.MoveNext()
                     End While
 
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(Objrs, True)
                     Else
                         CloseRecordsetEx(Objrs)
                     End If
 
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(Objcon)
                 Else
                     CloseDBConnectionEx(Objcon)

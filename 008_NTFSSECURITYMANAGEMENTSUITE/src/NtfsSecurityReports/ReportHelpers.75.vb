@@ -23,7 +23,7 @@ Partial Module ReportHelpers
         Try
 
             ' Open the Connection and Recordset for Database
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.AccessDatabase Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 connect = CreateObject("ADODB.Connection")
                 Success = OpenConnection(connect, StartupModule.GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
@@ -32,7 +32,7 @@ Partial Module ReportHelpers
 
 
             If Success Then
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.AccessDatabase Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     SearchReportCN = CreateObject("ADODB.Recordset")
                     IsLoadSearchReportGetsSuccess = OpenRecordSet(SearchReportCN, "Select * from [tblRevokeCAPSearchReports]", connect, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -50,14 +50,14 @@ Partial Module ReportHelpers
                         End If
                         SearchReportCN.MoveNext()
                     End While
-                    If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.AccessDatabase) Then
+                    If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                         CloseRecordset(SearchReportCN, True)
                     Else
                         CloseRecordsetEx(SearchReportCN)
                     End If
                 End If
 
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.AccessDatabase Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(connect)
                 Else
                     CloseDBConnectionEx(connect)
@@ -92,7 +92,7 @@ Partial Module ReportHelpers
         Try
 
             ' Open the Connection and Recordset for Database
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.AccessDatabase Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 connect = CreateObject("ADODB.Connection")
                 Success = OpenConnection(connect, StartupModule.GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
@@ -101,7 +101,7 @@ Partial Module ReportHelpers
 
 
             If Success Then
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.AccessDatabase Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     SearchReportCN = CreateObject("ADODB.Recordset")
                     IsLoadSearchReportGetsSuccess = OpenRecordSet(SearchReportCN, "Select * from [tblApplyCAPSearchReports]", connect, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -119,14 +119,14 @@ Partial Module ReportHelpers
                         End If
                         SearchReportCN.MoveNext()
                     End While
-                    If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.AccessDatabase) Then
+                    If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                         CloseRecordset(SearchReportCN, True)
                     Else
                         CloseRecordsetEx(SearchReportCN)
                     End If
                 End If
 
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.AccessDatabase Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(connect)
                 Else
                     CloseDBConnectionEx(connect)
@@ -161,7 +161,7 @@ Partial Module ReportHelpers
         Try
 
             ' Open the Connection and Recordset for Database
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.AccessDatabase Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 connect = CreateObject("ADODB.Connection")
                 Success = OpenConnection(connect, StartupModule.GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
@@ -170,7 +170,7 @@ Partial Module ReportHelpers
 
 
             If Success Then
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.AccessDatabase Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     SearchReportCN = CreateObject("ADODB.Recordset")
                     IsLoadSearchReportGetsSuccess = OpenRecordSet(SearchReportCN, "Select * from [tblCopySearchReports]", connect, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -188,14 +188,14 @@ Partial Module ReportHelpers
                         End If
                         SearchReportCN.MoveNext()
                     End While
-                    If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.AccessDatabase) Then
+                    If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                         CloseRecordset(SearchReportCN, True)
                     Else
                         CloseRecordsetEx(SearchReportCN)
                     End If
                 End If
 
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.AccessDatabase Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(connect)
                 Else
                     CloseDBConnectionEx(connect)
@@ -230,7 +230,7 @@ Partial Module ReportHelpers
         Try
 
             ' Open the Connection and Recordset for Database
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.AccessDatabase Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 connect = CreateObject("ADODB.Connection")
                 Success = OpenConnection(connect, StartupModule.GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
@@ -239,7 +239,7 @@ Partial Module ReportHelpers
 
 
             If Success Then
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.AccessDatabase Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     SearchReportCN = CreateObject("ADODB.Recordset")
                     IsLoadSearchReportGetsSuccess = OpenRecordSet(SearchReportCN, "Select * from [tblReplaceSearchReports]", connect, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -257,14 +257,14 @@ Partial Module ReportHelpers
                         End If
                         SearchReportCN.MoveNext()
                     End While
-                    If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.AccessDatabase) Then
+                    If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                         CloseRecordset(SearchReportCN, True)
                     Else
                         CloseRecordsetEx(SearchReportCN)
                     End If
                 End If
 
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.AccessDatabase Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(connect)
                 Else
                     CloseDBConnectionEx(connect)
@@ -299,7 +299,7 @@ Partial Module ReportHelpers
         Try
 
             ' Open the Connection and Recordset for Database
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.AccessDatabase Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 connect = CreateObject("ADODB.Connection")
                 Success = OpenConnection(connect, StartupModule.GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
@@ -308,7 +308,7 @@ Partial Module ReportHelpers
 
 
             If Success Then
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.AccessDatabase Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     SearchReportCN = CreateObject("ADODB.Recordset")
                     IsLoadSearchReportGetsSuccess = OpenRecordSet(SearchReportCN, "Select * from [tblRevokeSearchReports]", connect, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -326,14 +326,14 @@ Partial Module ReportHelpers
                         End If
                         SearchReportCN.MoveNext()
                     End While
-                    If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.AccessDatabase) Then
+                    If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                         CloseRecordset(SearchReportCN, True)
                     Else
                         CloseRecordsetEx(SearchReportCN)
                     End If
                 End If
 
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.AccessDatabase Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(connect)
                 Else
                     CloseDBConnectionEx(connect)

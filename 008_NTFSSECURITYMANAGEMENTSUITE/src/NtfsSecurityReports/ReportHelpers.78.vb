@@ -167,7 +167,7 @@ Partial Module ReportHelpers
 
         Dim hasCustomData, isGrantPermissions, isRevokePermissions As Boolean
         Cursor.Current = Cursors.WaitCursor
-        If (ADConnectionManager.BackEndDatabase = DatabaseType.Access) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             If strMoveDataTo = "Temp" Then
                 strScheduledTable = Gobj_Manager_DataHandler.DbName(MANAGER_INFO_DB)
                 strTempTable = Gobj_Manager_DataHandler.DbName("TempScheduleInfo")
@@ -202,7 +202,7 @@ Partial Module ReportHelpers
 
         ' The report rows are moved before the settings. Both calls get the same source,
         ' destination and task name.
-        If (ADConnectionManager.BackEndDatabase = DatabaseType.Access) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             CopyScheduledReportRows(strMoveDataTo, strScheduledTable, strTempTable, strSchedule)
 
 
@@ -211,7 +211,7 @@ Partial Module ReportHelpers
 
         End If
 
-        If (ADConnectionManager.BackEndDatabase = DatabaseType.Access) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             MoveSettingsInfoForManagerTask(strMoveDataTo, strScheduledTable, strTempTable, strSchedule, ScheduledTaskInfo.HasReportRequiringUsersListSelection, ScheduledTaskInfo.HasReportRequiringSharesListSelection)
 
         Else
@@ -247,7 +247,7 @@ Partial Module ReportHelpers
 
         ' Connections are opened only for an Access backend. For any other backend both flags stay
         ' False and nothing is copied.
-        If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             oCon_Scheduled = CreateObject("ADODB.Connection")
             oCon_Modified = CreateObject("ADODB.Connection")
             oRSet = CreateObject("ADODB.Recordset")
@@ -275,7 +275,7 @@ Partial Module ReportHelpers
                     oCon_Modified.Execute("Delete from " & strTableName_Modified & " Where [TaskName] =" & Quotes(strScheduleTaskName), , 128S)
 
                 End If
-                If (ADConnectionManager.BackEndDatabase = DatabaseType.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
 
                     bIsRecordsetObjOpen = OpenRecordSet(oRSet, strSelectSQL, oCon_Scheduled, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
 

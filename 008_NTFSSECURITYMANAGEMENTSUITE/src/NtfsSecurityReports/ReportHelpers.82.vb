@@ -31,7 +31,7 @@ Partial Module ReportHelpers
 
         ' The backend decides whether stores are addressed by file-based database names or by SQL
         ' database and table resource names.
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = CONSTANTS.BackEndType.MsAccessDataBase Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If strMoveDataTo = "Temp" Then
                 strManagerInfoDbName = Gobj_Manager_DataHandler.DbName(MANAGER_INFO_DB)
                 strTempScheduleInfoDbName = Gobj_Manager_DataHandler.DbName("TempScheduleInfo")
@@ -70,14 +70,14 @@ Partial Module ReportHelpers
             blnRemovePermissionTask = True
         End If
 
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = CONSTANTS.BackEndType.MsAccessDataBase Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' Rows are matched by task name.
             CopyScheduledReportRows(strMoveDataTo, strManagerInfoDbName, strTempScheduleInfoDbName, strTaskName)
         Else
             MoveExportInfoOfPermissionsForTaskSQL(strMoveDataTo, strManagerInfoDbName, strTempScheduleInfoDbName, strManagerInfoResName, strTempScheduleInfoResName, strTaskName)
         End If
 
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = CONSTANTS.BackEndType.MsAccessDataBase Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' The users and shares list flags are passed so only the selections this task needs
             ' are written.
             WriteRevokeTaskRecords(strMoveDataTo, strManagerInfoDbName, strTempScheduleInfoDbName, strTaskName, ScheduledTaskInfo.HasReportRequiringUsersListSelection, ScheduledTaskInfo.HasReportRequiringSharesListSelection)

@@ -23,7 +23,7 @@ Partial Module ReportHelpers
         Dim blnRes As Boolean = False
         Try
             '-> Delete data from table if we already have it
-            If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' The old rows for this task are deleted before the connection opens. If the
                 ' connection or recordset then fails, the task is left with no saved accounts.
                 Call DeleteTableRows("tblRevokeManagerAccountsList", strDBName, "[TaskName] = " & Quotes(strTaskName))
@@ -39,7 +39,7 @@ Partial Module ReportHelpers
             '-> Check if we found proper db
             If blnFound = True Then
                 '-> Open recordset
-                If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRecordset = CreateObject("ADODB.Recordset")
                     ' The filter 1=2 never matches, so this opens an empty recordset that is used
                     ' only to append rows. No existing data is read.
@@ -89,14 +89,14 @@ Partial Module ReportHelpers
                         objRecordset.Update()
                     End If
                     '-> Close connection
-                    If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Call CloseRecordset(objRecordset, True)
                     Else
                         Call CloseRecordsetEx(objRecordset)
                     End If
                 End If
                 '-> Close connection
-                If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Runs whether or not the recordset opened, so the connection is closed on
                     ' every path that reached it, except after an exception.
                     Call CloseConnection(objConnection)
@@ -125,7 +125,7 @@ Partial Module ReportHelpers
         Dim blnRes As Boolean = False
         Try
             '-> Delete data from table if we already have it
-            If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' Deletes happen before the connection opens. A later failure leaves this task
                 ' with no saved accounts.
                 Call DeleteTableRows("tblRevokeManagerAccountsList", strDBName, "[TaskName] = " & Quotes(strTaskName))
@@ -138,7 +138,7 @@ Partial Module ReportHelpers
             '-> Check if we found proper db
             If blnFound = True Then
                 '-> Open recordset
-                If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRecordset = CreateObject("ADODB.Recordset")
                     ' The 1=2 filter gives an empty recordset used only to append rows.
                     blnRes = OpenRecordSet(objRecordset, "Select * from [tblRevokeManagerAccountsList] where 1=2", objConnection, _
@@ -184,14 +184,14 @@ Partial Module ReportHelpers
                         objRecordset.Update()
                     End If
                     '-> Close connection
-                    If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Call CloseRecordset(objRecordset, True)
                     Else
                         Call CloseRecordsetEx(objRecordset)
                     End If
                 End If
                 '-> Close connection
-                If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call CloseConnection(objConnection)
                 Else
                     Call CloseDBConnectionEx(objConnection)
@@ -218,7 +218,7 @@ Partial Module ReportHelpers
         Dim blnRes As Boolean = False
         Try
             '-> Delete data from table if we already have it
-            If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' The task's previous rows are removed first. A failure after this point leaves
                 ' none.
                 Call DeleteTableRows("tblManagerAccountsList", strDBName, "[TaskName] = " & Quotes(strTaskName))
@@ -231,7 +231,7 @@ Partial Module ReportHelpers
             '-> Check if we found proper db
             If blnFound = True Then
                 '-> Open recordset
-                If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRecordset = CreateObject("ADODB.Recordset")
                     ' The 1=2 filter returns no rows, so the recordset serves only for AddNew.
                     blnRes = OpenRecordSet(objRecordset, "Select * from [tblManagerAccountsList] where 1=2", objConnection, _
@@ -274,14 +274,14 @@ Partial Module ReportHelpers
                         objRecordset.Update()
                     End If
                     '-> Close connection
-                    If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Call CloseRecordset(objRecordset, True)
                     Else
                         Call CloseRecordsetEx(objRecordset)
                     End If
                 End If
                 '-> Close connection
-                If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call CloseConnection(objConnection)
                 Else
                     Call CloseDBConnectionEx(objConnection)

@@ -16,7 +16,7 @@ Partial Module ReportHelpers
             ' The backend type is checked again before every open and close step. Each resource
             ' must be released by the helper matching the backend that opened it, so all branches
             ' in one call have to agree.
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' Only the desktop path creates the connection object here. The server path passes
                 ' Nothing to OpenDBConnectionEx.
                 cnManagerInfo = CreateObject("ADODB.Connection")
@@ -25,7 +25,7 @@ Partial Module ReportHelpers
                 bRet = OpenDBConnectionEx(cnManagerInfo, Gobj_Manager_DataHandler.SingleSQLDbName(MANAGER_INFO_DB))
             End If
             If bRet = True Then
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsManagerInfo = CreateObject("ADODB.Recordset")
                     ' Tasks are matched on the tree node's Name, not its displayed text. The
                     ' desktop tables have no prefix, while the server tables in the other branch
@@ -48,7 +48,7 @@ Partial Module ReportHelpers
                             rsManagerInfo.Movenext()
                         End While
                     End If
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rsManagerInfo)
 
                     Else
@@ -57,7 +57,7 @@ Partial Module ReportHelpers
                 End If
                 ' The connection is closed only when it opened, since bRet guards this whole
                 ' block.
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(cnManagerInfo)
                 Else
                     CloseDBConnectionEx(cnManagerInfo)
@@ -79,14 +79,14 @@ Partial Module ReportHelpers
         Dim bRet As Boolean = False
         Dim bManagerInfoExists As Boolean = False
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 cnManagerInfo = CreateObject("ADODB.Connection")
                 bRet = OpenConnection(cnManagerInfo, Gobj_Manager_DataHandler.DbName(MANAGER_INFO_DB))
             Else
                 bRet = OpenDBConnectionEx(cnManagerInfo, Gobj_Manager_DataHandler.SingleSQLDbName(MANAGER_INFO_DB))
             End If
             If bRet = True Then
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsManagerInfo = CreateObject("ADODB.Recordset")
                     bManagerInfoExists = OpenRecordSet(rsManagerInfo, "Select * from [tblRevokeManagerAccountsList] where [TaskName]=" & Quotes(Node.Name), cnManagerInfo, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -102,14 +102,14 @@ Partial Module ReportHelpers
                             rsManagerInfo.Movenext()
                         End While
                     End If
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rsManagerInfo)
 
                     Else
                         CloseRecordsetEx(rsManagerInfo)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(cnManagerInfo)
                 Else
                     CloseDBConnectionEx(cnManagerInfo)
@@ -130,14 +130,14 @@ Partial Module ReportHelpers
         Dim bManagerInfoExists As Boolean = False
         Dim strPermissions As String
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 cnManagerInfo = CreateObject("ADODB.Connection")
                 bRet = OpenConnection(cnManagerInfo, Gobj_Manager_DataHandler.DbName(MANAGER_INFO_DB))
             Else
                 bRet = OpenDBConnectionEx(cnManagerInfo, Gobj_Manager_DataHandler.SingleSQLDbName(MANAGER_INFO_DB))
             End If
             If bRet = True Then
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsManagerInfo = CreateObject("ADODB.Recordset")
                     bManagerInfoExists = OpenRecordSet(rsManagerInfo, "Select * from [tblManagerPermissions] where [TaskName]=" & Quotes(Node.Name), cnManagerInfo, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -157,13 +157,13 @@ Partial Module ReportHelpers
                         End If
                         rsManagerInfo.Movenext()
                     End While
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rsManagerInfo)
                     Else
                         CloseRecordsetEx(rsManagerInfo)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(cnManagerInfo)
                 Else
                     CloseDBConnectionEx(cnManagerInfo)
@@ -185,14 +185,14 @@ Partial Module ReportHelpers
         Dim bManagerInfoExists As Boolean = False
         Dim strSID As String
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 cnManagerInfo = CreateObject("ADODB.Connection")
                 bRet = OpenConnection(cnManagerInfo, Gobj_Manager_DataHandler.DbName(MANAGER_INFO_DB))
             Else
                 bRet = OpenDBConnectionEx(cnManagerInfo, Gobj_Manager_DataHandler.SingleSQLDbName(MANAGER_INFO_DB))
             End If
             If bRet = True Then
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsManagerInfo = CreateObject("ADODB.Recordset")
                     bManagerInfoExists = OpenRecordSet(rsManagerInfo, "Select * from [tblRevokeManagerOrphanedSIDs] where [TaskName]=" & Quotes(Node.Name), cnManagerInfo, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -211,13 +211,13 @@ Partial Module ReportHelpers
                         End If
                         rsManagerInfo.Movenext()
                     End While
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rsManagerInfo)
                     Else
                         CloseRecordsetEx(rsManagerInfo)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(cnManagerInfo)
                 Else
                     CloseDBConnectionEx(cnManagerInfo)
@@ -239,14 +239,14 @@ Partial Module ReportHelpers
         Dim bManagerInfoExists As Boolean = False
         Dim strPermissions As String
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 cnManagerInfo = CreateObject("ADODB.Connection")
                 bRet = OpenConnection(cnManagerInfo, Gobj_Manager_DataHandler.DbName(MANAGER_INFO_DB))
             Else
                 bRet = OpenDBConnectionEx(cnManagerInfo, Gobj_Manager_DataHandler.SingleSQLDbName(MANAGER_INFO_DB))
             End If
             If bRet = True Then
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsManagerInfo = CreateObject("ADODB.Recordset")
                     bManagerInfoExists = OpenRecordSet(rsManagerInfo, "Select * from [tblRevokeManagerPermissions] where [TaskName]=" & Quotes(Node.Name), cnManagerInfo, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -263,13 +263,13 @@ Partial Module ReportHelpers
                         End If
                         rsManagerInfo.Movenext()
                     End While
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rsManagerInfo)
                     Else
                         CloseRecordsetEx(rsManagerInfo)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(cnManagerInfo)
                 Else
                     CloseDBConnectionEx(cnManagerInfo)
@@ -291,14 +291,14 @@ Partial Module ReportHelpers
         Dim bManagerInfoExists As Boolean = False
         Dim strItem As String
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 cnManagerInfo = CreateObject("ADODB.Connection")
                 bRet = OpenConnection(cnManagerInfo, Gobj_Manager_DataHandler.DbName(MANAGER_INFO_DB))
             Else
                 bRet = OpenDBConnectionEx(cnManagerInfo, Gobj_Manager_DataHandler.SingleSQLDbName(MANAGER_INFO_DB))
             End If
             If bRet = True Then
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsManagerInfo = CreateObject("ADODB.Recordset")
                     ' The query has no ORDER BY. When several rows match, which one is read last,
                     ' and so kept, is up to the database.
@@ -318,13 +318,13 @@ Partial Module ReportHelpers
                             rsManagerInfo.Movenext()
                         End While
                     End If
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rsManagerInfo)
                     Else
                         CloseRecordsetEx(rsManagerInfo)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(cnManagerInfo)
                 Else
                     CloseDBConnectionEx(cnManagerInfo)

@@ -19,7 +19,7 @@ Partial Module ReportHelpers
 
             ' The Access branch creates the ADO connection object here. The other branch passes
             ' mcon as Nothing to OpenDBConnectionEx.
-            If ADConnectionManager.BackEndDatabase = E_BackEndDatabaseType.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 mcon = CreateObject("ADODB.Connection")
                 mflag = OpenConnection(mcon, StartupModule.Gobj_Manager_DataHandler.DbName(MANAGER_INFO_DB))
@@ -36,7 +36,7 @@ Partial Module ReportHelpers
                 ' with its own close helper (OpenRecordSet/CloseRecordset,
                 ' OpenRecordsetEx/CloseRecordsetEx). Mixing the two families would close with the
                 ' wrong helper.
-                If ADConnectionManager.BackEndDatabase = E_BackEndDatabaseType.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     mrec = CreateObject("ADODB.Recordset")
                     ' The filter uses the node's Name, not its displayed Text, so tasks are
@@ -73,7 +73,7 @@ Partial Module ReportHelpers
 
                     ' Only a recordset that opened successfully is closed. Likewise the connection
                     ' is closed only when mflag is True.
-                    If ADConnectionManager.BackEndDatabase = E_BackEndDatabaseType.MSACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                         CloseRecordset(mrec, True)
 
@@ -85,7 +85,7 @@ Partial Module ReportHelpers
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = E_BackEndDatabaseType.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     CloseConnection(mcon)
 
@@ -115,7 +115,7 @@ Partial Module ReportHelpers
         Dim mflagData As Boolean = False
         Try
 
-            If ADConnectionManager.BackEndDatabase = E_BackEndDatabaseType.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 mcon = CreateObject("ADODB.Connection")
                 mflag = OpenConnection(mcon, StartupModule.Gobj_Manager_DataHandler.DbName(MANAGER_INFO_DB))
@@ -128,7 +128,7 @@ Partial Module ReportHelpers
 
             If mflag = True Then
 
-                If ADConnectionManager.BackEndDatabase = E_BackEndDatabaseType.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     mrec = CreateObject("ADODB.Recordset")
                     mflagData = OpenRecordSet(mrec, "Select * from [tblManagerApplyontoOption] where [TaskName]=" & Quotes(Node.Name), mcon, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
@@ -154,7 +154,7 @@ Partial Module ReportHelpers
 
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = E_BackEndDatabaseType.MSACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                         CloseRecordset(mrec, True)
 
@@ -166,7 +166,7 @@ Partial Module ReportHelpers
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = E_BackEndDatabaseType.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     CloseConnection(mcon)
 
@@ -194,7 +194,7 @@ Partial Module ReportHelpers
         Dim mflagData As Boolean = False
         Try
 
-            If ADConnectionManager.BackEndDatabase = E_BackEndDatabaseType.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 mcon = CreateObject("ADODB.Connection")
                 mflag = OpenConnection(mcon, StartupModule.Gobj_Manager_DataHandler.DbName(MANAGER_INFO_DB))
@@ -207,7 +207,7 @@ Partial Module ReportHelpers
 
             If mflag = True Then
 
-                If ADConnectionManager.BackEndDatabase = E_BackEndDatabaseType.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     mrec = CreateObject("ADODB.Recordset")
                     mflagData = OpenRecordSet(mrec, "Select * from [tblManagerSelectedApplyRules] where [TaskName]=" & Quotes(Node.Name), mcon, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
@@ -235,7 +235,7 @@ Partial Module ReportHelpers
 
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = E_BackEndDatabaseType.MSACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                         CloseRecordset(mrec, True)
 
@@ -247,7 +247,7 @@ Partial Module ReportHelpers
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = E_BackEndDatabaseType.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     CloseConnection(mcon)
 
@@ -278,7 +278,7 @@ Partial Module ReportHelpers
         Dim expPath As String
         Try
 
-            If ADConnectionManager.BackEndDatabase = E_BackEndDatabaseType.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 mcon = CreateObject("ADODB.Connection")
                 mflag = OpenConnection(mcon, StartupModule.Gobj_Manager_DataHandler.DbName(MANAGER_INFO_DB))
@@ -291,7 +291,7 @@ Partial Module ReportHelpers
 
             If mflag = True Then
 
-                If ADConnectionManager.BackEndDatabase = E_BackEndDatabaseType.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     mrec = CreateObject("ADODB.Recordset")
                     mflagData = OpenRecordSet(mrec, "Select * from [tblManagerScheduledReports] where [TaskName]=" & Quotes(Node.Name), mcon, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
@@ -328,7 +328,7 @@ Partial Module ReportHelpers
 
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = E_BackEndDatabaseType.MSACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                         CloseRecordset(mrec, True)
 
@@ -340,7 +340,7 @@ Partial Module ReportHelpers
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = E_BackEndDatabaseType.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     CloseConnection(mcon)
 
@@ -369,7 +369,7 @@ Partial Module ReportHelpers
 
         Try
 
-            If ADConnectionManager.BackEndDatabase = E_BackEndDatabaseType.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 mcon = CreateObject("ADODB.Connection")
                 mflag = OpenConnection(mcon, strDBName)
@@ -382,7 +382,7 @@ Partial Module ReportHelpers
 
             If mflag = True Then
 
-                If ADConnectionManager.BackEndDatabase = E_BackEndDatabaseType.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     mrec = CreateObject("ADODB.Recordset")
                     mflagData = OpenRecordSet(mrec, "Select * from [tblManagerAccountsList] where [TaskName]=" & Quotes(strTaskName), mcon, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
@@ -412,7 +412,7 @@ Partial Module ReportHelpers
 
                     Loop
 
-                    If ADConnectionManager.BackEndDatabase = E_BackEndDatabaseType.MSACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                         CloseRecordset(mrec, True)
 
@@ -424,7 +424,7 @@ Partial Module ReportHelpers
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = E_BackEndDatabaseType.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     CloseConnection(mcon)
 

@@ -32,7 +32,7 @@ Partial Module ReportHelpers
 
         Try
             'open database connection
-            If ADConnectionManager.BackEndDatabase = BackEndType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objconn = CreateObject("ADODB.Connection")
                 blnSucceeded = OpenConnection(objconn, strDBName)
             Else
@@ -41,7 +41,7 @@ Partial Module ReportHelpers
 
             If blnSucceeded = True Then
                 'create the object Recordset in order to open it
-                If ADConnectionManager.BackEndDatabase = BackEndType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rs = CreateObject("ADODB.Recordset")
                     blnRecFound = OpenRecordSet(rs, "Select * from [tblManagerSelectedApplyRules] where [TaskName]=" & Quotes(strTaskName), objconn, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -65,7 +65,7 @@ Partial Module ReportHelpers
                     Loop
                     ' The recordset is closed only when it was opened, and always before its
                     ' connection.
-                    If ADConnectionManager.BackEndDatabase = BackEndType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rs, True)
                     Else
                         CloseRecordsetEx(rs)
@@ -73,7 +73,7 @@ Partial Module ReportHelpers
                 End If
                 ' The connection is closed only when it was opened, so a failed open is never
                 ' closed.
-                If ADConnectionManager.BackEndDatabase = BackEndType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(objconn)
                 Else
                     CloseDBConnectionEx(objconn)
@@ -105,7 +105,7 @@ Partial Module ReportHelpers
 
         Try
             'open database connection
-            If ADConnectionManager.BackEndDatabase = BackEndType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objconn = CreateObject("ADODB.Connection")
                 blnSucceeded = OpenConnection(objconn, strDBName)
             Else
@@ -113,7 +113,7 @@ Partial Module ReportHelpers
             End If
             If blnSucceeded = True Then
                 'create the object Recordset in order to open it
-                If ADConnectionManager.BackEndDatabase = BackEndType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rs = CreateObject("ADODB.Recordset")
                     blnRecFound = OpenRecordSet(rs, "Select * from [tblRevokeManagerAccountsList] where [TaskName]=" & Quotes(strTaskName), objconn, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -131,13 +131,13 @@ Partial Module ReportHelpers
                         End If
                         rs.MoveNext()
                     Loop
-                    If ADConnectionManager.BackEndDatabase = BackEndType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rs, True)
                     Else
                         CloseRecordsetEx(rs)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(objconn)
                 Else
                     CloseDBConnectionEx(objconn)
@@ -165,7 +165,7 @@ Partial Module ReportHelpers
 
         Try
             'open database connection
-            If ADConnectionManager.BackEndDatabase = BackEndType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objconn = CreateObject("ADODB.Connection")
                 blnSucceeded = OpenConnection(objconn, strDBName)
             Else
@@ -173,7 +173,7 @@ Partial Module ReportHelpers
             End If
             If blnSucceeded = True Then
                 'create the object Recordset in order to open it
-                If ADConnectionManager.BackEndDatabase = BackEndType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rs = CreateObject("ADODB.Recordset")
                     blnRecFound = OpenRecordSet(rs, "Select * from [tblRevokeManagerAccountsList] where [TaskName]=" & Quotes(strTaskName), objconn, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -196,13 +196,13 @@ Partial Module ReportHelpers
                         End If
                         rs.MoveNext()
                     Loop
-                    If ADConnectionManager.BackEndDatabase = BackEndType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rs, True)
                     Else
                         CloseRecordsetEx(rs)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(objconn)
                 Else
                     CloseDBConnectionEx(objconn)
@@ -231,7 +231,7 @@ Partial Module ReportHelpers
 
         Try
             'open database connection
-            If ADConnectionManager.BackEndDatabase = BackEndType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objconn = CreateObject("ADODB.Connection")
                 blnSucceeded = OpenConnection(objconn, strDBName)
             Else
@@ -239,7 +239,7 @@ Partial Module ReportHelpers
             End If
             If blnSucceeded = True Then
                 'create the object Recordset in order to open it
-                If ADConnectionManager.BackEndDatabase = BackEndType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rs = CreateObject("ADODB.Recordset")
                     blnRecFound = OpenRecordSet(rs, "Select * from [tblRevokeManagerOrphanedSIDs] where [TaskName]=" & Quotes(strTaskName), objconn, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -259,13 +259,13 @@ Partial Module ReportHelpers
                         End If
                         rs.MoveNext()
                     Loop
-                    If ADConnectionManager.BackEndDatabase = BackEndType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rs, True)
                     Else
                         CloseRecordsetEx(rs)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(objconn)
                 Else
                     CloseDBConnectionEx(objconn)

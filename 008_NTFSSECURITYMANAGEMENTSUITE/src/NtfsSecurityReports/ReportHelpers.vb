@@ -300,7 +300,7 @@ Partial Module ReportHelpers
 
             Dim strosql_account = String.Empty
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DataBackEnd.SQL_DB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' This part is non-empty only for the SQL back end and is used only in the table
                 ' name built for the SQL delete.
                 strosql_account = "MainDB"
@@ -321,7 +321,7 @@ Partial Module ReportHelpers
                 AddNodes(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
             Else
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DataBackEnd.Access_DB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     ' When binding options are not available, this domain's cached server rows are
                     ' removed from the Access store before AddNodes rebuilds the node. Rows of

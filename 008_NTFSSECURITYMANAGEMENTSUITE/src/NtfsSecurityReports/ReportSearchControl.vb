@@ -626,9 +626,9 @@ Friend Class ReportSearchControl
                         ' [Event ID] is a text column in the dump tables, so each ID is compared
                         ' as a quoted string. IDs 5140 and 5142 give [Event ID] =q(5140) OR [Event
                         ' ID] =q(5142).
-                        eidQuery = String.Format("[Event ID] ={0}", ReportHelpers.Quotes(eid))
+                        eidQuery = String.Format("[Event ID] ={0}", NTFSSecurityManagementSuiteCommon.mGlob.Quotes(eid))
                     Else
-                        eidQuery = String.Format("{0}{1}OR [Event ID] ={2}", eidQuery, Space(1), ReportHelpers.Quotes(eid))
+                        eidQuery = String.Format("{0}{1}OR [Event ID] ={2}", eidQuery, Space(1), NTFSSecurityManagementSuiteCommon.mGlob.Quotes(eid))
                     End If
                 Next
             End If
@@ -641,10 +641,10 @@ Friend Class ReportSearchControl
                     sHostName = HostCred.Substring(0, HostCred.IndexOf(";"))
                     sDomainname = HostCred.Substring(HostCred.IndexOf(";") + 1)
                     If (String.IsNullOrEmpty(sHostQuery)) Then
-                        sHostQuery = String.Format("([Host Name] = {0} AND [Domain Name] = {1})", ReportHelpers.Quotes(sHostName), ReportHelpers.Quotes(sDomainname))
+                        sHostQuery = String.Format("([Host Name] = {0} AND [Domain Name] = {1})", NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sHostName), NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sDomainname))
                     Else
 
-                        sHostQuery = String.Format("{0} OR ([Host Name] = {1} AND [Domain Name] = {2})", sHostQuery, ReportHelpers.Quotes(sHostName), ReportHelpers.Quotes(sDomainname))
+                        sHostQuery = String.Format("{0} OR ([Host Name] = {1} AND [Domain Name] = {2})", sHostQuery, NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sHostName), NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sDomainname))
                     End If
                 Next
             End If
@@ -666,7 +666,7 @@ Friend Class ReportSearchControl
                         ' Here the upper bound is ToDate plus one day plus one second, exclusive.
                         ' Both bounds are passed as quoted strings in invariant-culture format for
                         ' SQL Server to convert.
-                        sbWhere.Append(String.Format("({0}) AND ({1}) AND ([Change made on] >={2} AND [Change made on] < DATEADD(second,1,{3}))", eidQuery, sHostQuery, ReportHelpers.Quotes(.StartDate.ToString(System.Globalization.CultureInfo.InvariantCulture)), ReportHelpers.Quotes(.ToDate.AddDays(1).ToString(System.Globalization.CultureInfo.InvariantCulture))))
+                        sbWhere.Append(String.Format("({0}) AND ({1}) AND ([Change made on] >={2} AND [Change made on] < DATEADD(second,1,{3}))", eidQuery, sHostQuery, NTFSSecurityManagementSuiteCommon.mGlob.Quotes(.StartDate.ToString(System.Globalization.CultureInfo.InvariantCulture)), NTFSSecurityManagementSuiteCommon.mGlob.Quotes(.ToDate.AddDays(1).ToString(System.Globalization.CultureInfo.InvariantCulture))))
                     End If
 
                 End If

@@ -43,12 +43,12 @@ Partial Friend Class ReportWizardForm
         chkErrCount.Visible = False
 
         'Check DB Tables
-        If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.EBackendDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' The schedule and enumerator tables are checked for the active backend before
             ' anything below reads them.
             GObj_DataHandler.CheckDb("TempScheduleInfo")
             GObj_DataHandler.CheckDb("Enumerator")
-        ElseIf ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.EBackendDatabase.SqlDatabase Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             GObj_DataHandler.CheckSQLDBTables("TempScheduleInfo")
             GObj_DataHandler.CheckSQLDBTables("Enumerator")
         End If
@@ -72,7 +72,7 @@ Partial Friend Class ReportWizardForm
         _Command4_3.Enabled = False
 
         ' The SQL export format is offered only when the backend is SQL Server.
-        If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.EBackendDatabase.SqlDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             Me.cboSupportedFormatsUserList.Items.Clear()
             Me.cboSupportedFormatsUserList.Items.Add("HTML")
             Me.cboSupportedFormatsUserList.Items.Add("CSV")
@@ -189,7 +189,7 @@ Partial Friend Class ReportWizardForm
                     ' Reads this task's saved permission-report options into the locals and the
                     ' Selected* members. Access is given the database file name and SQL Server the
                     ' database name, and both get the resolved table name.
-                    Call GetFolderPermBuiltinReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.EBackendDatabase.AccessDatabase, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"), StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), Nothing, blnHideIdenticalPermissions, StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo"), blnIncludeMembership, blnIncludeSID, strValidateError, strNoExportErrors, strSMTPServer, strEmailBody, strEmailSubject, strFromAddress, strToAddress, strChkErrors, SelectedErrors, SelectedPermissions, SelectedAccountcategory, strFilterError, BlnChkUnknown, strFilterConditions, strCustomFields, blnIncludeMember, blnUnkownAccounts, blnDisabledAccount, blnExpiredAccounts, blnSelectFirstItem, gTaskSettings.TaskName)
+                    Call GetFolderPermBuiltinReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"), StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), Nothing, blnHideIdenticalPermissions, StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo"), blnIncludeMembership, blnIncludeSID, strValidateError, strNoExportErrors, strSMTPServer, strEmailBody, strEmailSubject, strFromAddress, strToAddress, strChkErrors, SelectedErrors, SelectedPermissions, SelectedAccountcategory, strFilterError, BlnChkUnknown, strFilterConditions, strCustomFields, blnIncludeMember, blnUnkownAccounts, blnDisabledAccount, blnExpiredAccounts, blnSelectFirstItem, gTaskSettings.TaskName)
 
                     FilterConditions = strFilterConditions
                     CustomFields = strCustomFields
@@ -216,7 +216,7 @@ Partial Friend Class ReportWizardForm
                     Me.chkValidateError.CheckState = IIf(strValidateError = "Y", CheckState.Checked, CheckState.Unchecked)
                     Me.chkErrCount.CheckState = IIf(blnSelectFirstItem, CheckState.Checked, CheckState.Unchecked)
                     '//Error Options
-                    If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.EBackendDatabase.SqlDatabase Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         blnHiligt = IIf(strChkErrors = "Y", CheckState.Checked, CheckState.Unchecked)
                         Me.chkIncludeErrors.Checked = IIf(strFilterError = "-1", CheckState.Checked, CheckState.Unchecked)
                     Else
@@ -342,10 +342,10 @@ Partial Friend Class ReportWizardForm
             Exit Sub
         End If
 
-        If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.EBackendDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ObjConnection = CreateObject("ADODB.Connection")
             Blnflag = OpenConnection(ObjConnection, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.EBackendDatabase.SqlDatabase Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             Blnflag = OpenDBConnectionEx(ObjConnection, StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             ' On SQL Server the table name is built from the shared prefix plus the resolved name.
             ' Access uses plain tblscheduledreports.
@@ -354,13 +354,13 @@ Partial Friend Class ReportWizardForm
 
         If Blnflag = True Then
 
-            If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.EBackendDatabase.AccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ObjRecordset = CreateObject("ADODB.Recordset")
                 ' DISTINCT collapses identical rows for the task. If rows differ, only the first
                 ' one returned is read.
-                blnRetVal = OpenRecordSet(ObjRecordset, "select Distinct [Export], [Export Path], [Export Format], [Print], [Printer], [Email], [Email Format], [To Address], [From Address],[Mail Subject], [Mail Body], [SMTP Server], [Is Zip], [Display Name] from tblscheduledreports Where [TaskName] =  " & ReportHelpers.Quotes(strTaskName), ObjConnection, CursorTypes.adOpenDynamic, LockTypes.adLockPessimistic)
-            ElseIf ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.EBackendDatabase.SqlDatabase Then
-                blnRetVal = OpenRecordsetEx(ObjConnection, ObjRecordset, "select Distinct [Export], [Export Path], [Export Format], [Print], [Printer], [Email], [Email Format], [To Address], [From Address],[Mail Subject], [Mail Body], [SMTP Server], [Is Zip], [Display Name] from [" & ADConnectionManager.GetSQLTablesName() & strReportTableName & "tblscheduledreports] Where [TaskName] =  " & ReportHelpers.Quotes(strTaskName))
+                blnRetVal = OpenRecordSet(ObjRecordset, "select Distinct [Export], [Export Path], [Export Format], [Print], [Printer], [Email], [Email Format], [To Address], [From Address],[Mail Subject], [Mail Body], [SMTP Server], [Is Zip], [Display Name] from tblscheduledreports Where [TaskName] =  " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName), ObjConnection, CursorTypes.adOpenDynamic, LockTypes.adLockPessimistic)
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+                blnRetVal = OpenRecordsetEx(ObjConnection, ObjRecordset, "select Distinct [Export], [Export Path], [Export Format], [Print], [Printer], [Email], [Email Format], [To Address], [From Address],[Mail Subject], [Mail Body], [SMTP Server], [Is Zip], [Display Name] from [" & ADConnectionManager.GetSQLTablesName() & strReportTableName & "tblscheduledreports] Where [TaskName] =  " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             End If
 
             If blnRetVal = True Then
@@ -392,7 +392,7 @@ Partial Friend Class ReportWizardForm
                 End If
                 ' The close call matches how the recordset was opened, and it runs only when the
                 ' open succeeded.
-                If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.EBackendDatabase.AccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call CloseRecordset(ObjRecordset, True)
                 Else
                     Call CloseRecordsetEx(ObjRecordset)
@@ -401,7 +401,7 @@ Partial Friend Class ReportWizardForm
         End If
 
         ' This runs whether or not the connection opened.
-        If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.EBackendDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Call CloseConnection(ObjConnection)
         Else
             Call CloseDBConnectionEx(ObjConnection)

@@ -137,7 +137,7 @@ Partial Friend Class ReportWizardForm
                     MsgBox("Task created successfully.", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
                 Else
                     mGlob.CheckandCreateTaskSettings(mGlob.CurrentPath("Schedules.XML", True), Trim(TxtTaskName.Text), strDBConnString, IsSharepointDatabase)
-                    MsgBox(ReportHelpers.Quotes(Trim(TxtTaskName.Text)) & " has been updated.", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
+                    MsgBox(NTFSSecurityManagementSuiteCommon.mGlob.Quotes(Trim(TxtTaskName.Text)) & " has been updated.", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
                 End If
             End If
             ReportHelpers.LockWindowUpdate(0)

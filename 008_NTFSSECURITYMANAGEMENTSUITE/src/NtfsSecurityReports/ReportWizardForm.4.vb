@@ -194,7 +194,7 @@ Partial Friend Class ReportWizardForm
                 If gTaskSettings.Mode = "Create" Then
                     MsgBox("Task created successfully.", vbInformation, mVariables.GStr_MsgCap)
                 Else
-                    MsgBox(ReportHelpers.Quotes(Trim(Me.TxtTaskName.Text)) & " has been updated.", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
+                    MsgBox(NTFSSecurityManagementSuiteCommon.mGlob.Quotes(Trim(Me.TxtTaskName.Text)) & " has been updated.", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
                 End If
                 mGlob.CheckandCreateTaskSettings(mGlob.CurrentPath("Schedules.XML", True), Trim(Me.TxtTaskName.Text), strrepdbtype, blnSQLDBCreationType)
             End If

@@ -359,7 +359,7 @@ Partial Class ReportWizardForm
                         nAccessControlLevel = shrFolderinfo.SubFolderLevel
                         ' When no computer name can be taken from strShare, the text is treated as
                         ' a whole server. For example, "FS01" is shown as "FS01 (All Shares)".
-                        If ReportHelpers.GetComputerNameFromUncPath(strShare, strServerName) = False Then
+                        If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strShare, strServerName) = False Then
                             strServerName = strShare
                             strText = " (All Shares)"
                         Else

@@ -210,9 +210,9 @@ ErrorHandler:
         ' the folder is rejected. When it is True, this check is skipped and the lookup below is
         ' attempted without requiring success.
         If NTFSSecurityManagementSuiteCommon.mGlob.GB_FullVersion = False Then
-            If ReportHelpers.GetComputerNameFromUncPath(strFolder, strComputerName) Then
-                If ReportHelpers.GetComputerDomainName(strComputerName, vbNullString, vbNullString, True, Me.Handle.ToInt32, strDomainName, strServerName, vDomainObjects) Then
-                    If ReportHelpers.ISEmpty(strDomainName) = False Then
+            If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strFolder, strComputerName) Then
+                If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strComputerName, vbNullString, vbNullString, True, Me.Handle.ToInt32, strDomainName, strServerName, vDomainObjects) Then
+                    If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomainName) = False Then
                         GoTo Success
                     Else
                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap)
@@ -234,9 +234,9 @@ ErrorHandler:
 Success:
         ' The lookup is repeated for both version paths because the fallthrough from a full
         ' version arrives here without a domain or server.
-        ReportHelpers.GetComputerNameFromUncPath(strFolder, strComputerName)
-        ReportHelpers.GetComputerDomainName(strComputerName, vbNullString, vbNullString, True, Me.Handle.ToInt32, strDomainName, strServerName, vDomainObjects)
-        If ReportHelpers.ISEmpty(strDomainName) = False And ReportHelpers.ISEmpty(strServerName) = False Then
+        NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strFolder, strComputerName)
+        NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(strComputerName, vbNullString, vbNullString, True, Me.Handle.ToInt32, strDomainName, strServerName, vDomainObjects)
+        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDomainName) = False And NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strServerName) = False Then
             strDirectPath = String.Empty
             ' With domain "CORP" and server "DC1", the direct path is "DCORP\DC1". If either part
             ' is empty, the entry is added with an empty direct path instead.

@@ -39,7 +39,7 @@ Partial Friend Class RevokePermissionWizard
         ' ("\\FS01","\\FS02").
         If Len(strServerCollection) Then
             strServerCollection = "(" & Microsoft.VisualBasic.Left(strServerCollection, Len(strServerCollection) - 1) & ")"
-            If ADConnectionManager.BackEndDatabase = DataBackEnd.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' Open database
                 conn = CreateObject("ADODB.Connection")
                 If OpenConnection(conn, ServerName) Then
@@ -57,7 +57,7 @@ Partial Friend Class RevokePermissionWizard
                     End If
                     CloseConnection(conn)
                 End If
-            ElseIf ADConnectionManager.BackEndDatabase = DataBackEnd.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If OpenDBConnectionEx(conn, ServerName) Then
                     If OpenRecordsetEx(conn, rsShare, "Select * from [" & strOLEDB & "tblShares] where [ServerName] in " & strServerCollection) Then
                         While Not rsShare.EOF()
@@ -194,7 +194,7 @@ Partial Friend Class RevokePermissionWizard
             jiq(REPORT_ID, Inclusion)
             ' The default cursor comes back only if nothing in between throws.
             Cursor.Current = Cursors.WaitCursor
-            If zEjmz(Inclusion, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = DataBackEnd.MSACCESS, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) = True Then
+            If zEjmz(Inclusion, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) = True Then
                 qekatZ(Inclusion)
             End If
             sh8y8Z()
@@ -223,7 +223,7 @@ Partial Friend Class RevokePermissionWizard
                 jiq(SearchReportName, Inclusion)
             End If
             Cursor.Current = Cursors.WaitCursor
-            If zEjmz(Inclusion, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = DataBackEnd.MSACCESS, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) = True Then
+            If zEjmz(Inclusion, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) = True Then
                 qekatZ(Inclusion)
             End If
             sh8y8Z()
@@ -246,7 +246,7 @@ Partial Friend Class RevokePermissionWizard
         Dim sqlCon As SqlClient.SqlConnection
         Dim dsData As DataSet
         Dim Query As String = String.Empty
-        If (ADConnectionManager.BackEndDatabase = DataBackEnd.MSACCESS) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             ' strFilter is placed into the IN list as it stands, so it must already hold quoted
             ' items such as 'User','Global Group'. Only the filtered query is ordered by account
             ' name.
@@ -255,7 +255,7 @@ Partial Friend Class RevokePermissionWizard
             Else
                 Query = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]  = " & Quotes("\\" & ServerName) & " And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
-        ElseIf (ADConnectionManager.BackEndDatabase = DataBackEnd.SQLServer) Then
+        ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
             If ISEmpty(strFilter) Then
                 Query = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName] = " & Quotes("\\" & ServerName)
 
@@ -272,7 +272,7 @@ Partial Friend Class RevokePermissionWizard
         ' The grid is unbound first, so a failed open or fill leaves it empty rather than showing
         ' stale rows.
         objgrdview.DataSource = Nothing
-        If (ADConnectionManager.BackEndDatabase = DataBackEnd.MSACCESS) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             If (OpenOLEDBConnection(oledbCon, strDBName)) Then
                 msDataAdptr = New OleDb.OleDbDataAdapter(Query, oledbCon)
                 msDataAdptr1 = New OleDb.OleDbDataAdapter(dcQuery, oledbCon)
@@ -282,7 +282,7 @@ Partial Friend Class RevokePermissionWizard
                 objgrdview.DataSource = dsData.Tables("ResultTable")
             End If
             CloseOLEDBConnection(oledbCon)
-        ElseIf (ADConnectionManager.BackEndDatabase = DataBackEnd.SQLServer) Then
+        ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
             ' No database name is passed here. The SQL Server query reaches the table through the
             ' strDBName qualifier instead.
             If (OpenSQLConnection(sqlCon, "")) Then
@@ -311,7 +311,7 @@ Partial Friend Class RevokePermissionWizard
             bytCount = False
             ' DbName is ByVal, so clearing it affects only this call. On SQL Server it is joined
             ' straight to "tblStatus", so it must carry its own separator.
-            If (ADConnectionManager.BackEndDatabase = DataBackEnd.MSACCESS) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 DbName = String.Empty
             End If
             ' Report name is the text after the first "-" of RepKey, e.g. "Report-CORP" gives
@@ -368,9 +368,9 @@ Partial Friend Class RevokePermissionWizard
                 strAllowedServers(j) = strValue
                 j = j + 1
             Next
-            If ADConnectionManager.BackEndDatabase = DataBackEnd.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = DataBackEnd.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
         End If
@@ -421,13 +421,13 @@ Partial Friend Class RevokePermissionWizard
         If Not ISEmpty(strServers) Then
             strServers = Microsoft.VisualBasic.Left(strServers, Len(strServers) - 1)
         End If
-        If (ADConnectionManager.BackEndDatabase = DataBackEnd.MSACCESS) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             If ISEmpty(strFilter) Then
                 Query = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in ( " & strServers & ")"
             Else
                 Query = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in (" & strServers & ")  And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
-        ElseIf (ADConnectionManager.BackEndDatabase = DataBackEnd.SQLServer) Then
+        ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
             If ISEmpty(strFilter) Then
                 Query = "Select distinct [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName] in ( " & strServers & ")"
             Else
@@ -439,7 +439,7 @@ Partial Friend Class RevokePermissionWizard
         fstringmDataAdptr = Nothing
         sqlCon = Nothing
         objgrdview.DataSource = Nothing
-        If (ADConnectionManager.BackEndDatabase = DataBackEnd.MSACCESS) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             If (OpenOLEDBConnection(oledbCon, strDBName)) Then
                 msDataAdptr = New OleDb.OleDbDataAdapter(Query, oledbCon)
                 dsData = New DataSet
@@ -447,7 +447,7 @@ Partial Friend Class RevokePermissionWizard
                 objgrdview.DataSource = dsData.Tables("ResultTable")
             End If
             CloseOLEDBConnection(oledbCon)
-        ElseIf (ADConnectionManager.BackEndDatabase = DataBackEnd.SQLServer) Then
+        ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
             If (OpenSQLConnection(sqlCon, "")) Then
                 msDataAdptr2 = New SqlClient.SqlDataAdapter(Query, sqlCon)
                 dsData = New DataSet

@@ -30,13 +30,13 @@ Namespace NtfsSecurityReports
                         ' Existing rows for this task and object type are deleted first, so saving
                         ' again replaces the entry instead of adding a duplicate. 128 is ADO's
                         ' adExecuteNoRecords, so the delete returns no recordset.
-                        connection.Execute("Delete from [tblRevokeHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(taskName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(enumObjectType), , 128S)
+                        connection.Execute("Delete from [tblRevokeHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(taskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(enumObjectType), , 128S)
                         recordset = CreateObject("ADODB.Recordset")
                         ' "where 1=2" matches no rows, so the recordset opens empty and serves
                         ' only to give the table's columns for AddNew.
                         isRecordsetOpen = ReportHelpers.OpenRecordSet(recordset, "Select * from tblRevokeHostsListForObjectEnum" & " where 1=2", connection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                     ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                        connection.Execute("Delete from [PermissionManagertblRevokeHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(taskName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(enumObjectType), , 128S)
+                        connection.Execute("Delete from [PermissionManagertblRevokeHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(taskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(enumObjectType), , 128S)
                         isRecordsetOpen = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(connection, recordset, "Select * from [PermissionManagertblRevokeHostsListForObjectEnum]" & " where 1=2")
                     End If
                     If isRecordsetOpen Then
@@ -120,7 +120,7 @@ Namespace NtfsSecurityReports
 
             ' Rows for the task are deleted before the connection is opened, so if the open fails
             ' the task is left with no accounts rather than the old ones.
-            ReportHelpers.DeleteTableRows("tblAccountsList", strDBName, "[TaskName] = " & ReportHelpers.Quotes(strTaskName)) 'Remove all records already present under the task name
+            ReportHelpers.DeleteTableRows("tblAccountsList", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName)) 'Remove all records already present under the task name
 
             dbcon = CreateObject("ADODB.Connection")
 
@@ -136,7 +136,7 @@ Namespace NtfsSecurityReports
 
                         ' TaskName is written only when ISEmpty is false for the trimmed task
                         ' name.
-                        If Not ReportHelpers.ISEmpty(Trim(strTaskName)) Then dbrs("TaskName").Value = strTaskName
+                        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(strTaskName)) Then dbrs("TaskName").Value = strTaskName
 
                         Dim strServerNameFromBrowseList As String = String.Empty
                         ' Column 1's Tag holds the server. A leading "\\" is stripped, so "\\FS01"
@@ -184,11 +184,11 @@ Namespace NtfsSecurityReports
                 Dim hostValue As String
                 Dim serverName As String
                 If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                    connection.Execute("Delete from [tblRevokeHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(taskValue) & " and [Enum Object Type] = " & ReportHelpers.Quotes(enumObjectType), , 128S)
+                    connection.Execute("Delete from [tblRevokeHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(taskValue) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(enumObjectType), , 128S)
                     recordset = CreateObject("ADODB.Recordset")
                     isRecordsetOpen = ReportHelpers.OpenRecordSet(recordset, "Select * from tblRevokeHostsListForObjectEnum" & " where 1=2", connection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                    connection.Execute("Delete from [PermissionManagertblRevokeHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(taskValue) & " and [Enum Object Type] = " & ReportHelpers.Quotes(enumObjectType), , 128S)
+                    connection.Execute("Delete from [PermissionManagertblRevokeHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(taskValue) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(enumObjectType), , 128S)
                     isRecordsetOpen = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(connection, recordset, "Select * from [PermissionManagertblRevokeHostsListForObjectEnum]" & " where 1=2")
                 End If
                 If isRecordsetOpen Then

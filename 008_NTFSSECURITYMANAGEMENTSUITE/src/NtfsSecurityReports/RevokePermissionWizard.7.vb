@@ -437,9 +437,9 @@ Partial Friend Class RevokePermissionWizard
         If ADConnectionManager.BackEndDatabase = 0 Then
             ' Stored server names carry a leading "\\", so a plain name such as SRV01 is matched
             ' as "\\SRV01".
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & ReportHelpers.Quotes("\\" & ServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & Replace(strDBName, "]", "]]") & "].dbo.[EnumerationtblAllAccounts] where [ServerName]= " & ReportHelpers.Quotes("\\" & ServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & Replace(strDBName, "]", "]]") & "].dbo.[EnumerationtblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
         End If
 
         If ADConnectionManager.BackEndDatabase = 0 Then

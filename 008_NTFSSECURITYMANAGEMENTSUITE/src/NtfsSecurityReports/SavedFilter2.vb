@@ -105,7 +105,7 @@ Friend Class SavedFilter2
     Public Sub New()
         Dim strSQLQuery As String = ""
         Dim sqlcnFilterSQLCN As SqlConnection = Nothing
-        If ADConnectionManager.BackEndDatabase = eBackendDatabase.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CreateMDBSaveFilterTables()
         Else
 
@@ -335,7 +335,7 @@ Friend Class SavedFilter2
                 MessageBox.Show("Invalid report type.", "NTFS Change Auditor", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             End If
 
-            If ADConnectionManager.BackEndDatabase = eBackendDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 'create SavedFilters table if not present
                 CreateMDBSaveFilterTables()
 
@@ -416,7 +416,7 @@ Friend Class SavedFilter2
                         " WHERE [Filter Name] = " & Quotes(strFilterName)
 
             strQuery = strQuery & strWhereClause
-            If ADConnectionManager.BackEndDatabase = eBackendDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 If OpenOLEDBConnection(objOleDBConnection, MDBFileName) = True Then
                     blnSuccess = HasDataExistsinMDB(strFilterTable, objOleDBConnection, strQuery)
                 End If
@@ -463,7 +463,7 @@ Friend Class SavedFilter2
 
         Try
 
-            If ADConnectionManager.BackEndDatabase = eBackendDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objADOReturn = CreateObject("ADODB.Connection")
                 If OpenConnection(objADOReturn, MDBFileName) = True Then
                     If Len(Trim(strFilterName)) > 0 Then
@@ -578,7 +578,7 @@ Friend Class SavedFilter2
                 Exit Function
             End If
 
-            If ADConnectionManager.BackEndDatabase = eBackendDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 objADOConnection = CreateObject("ADODB.Connection")
                 If OpenConnection(objADOConnection, MDBFileName) = True Then
@@ -788,7 +788,7 @@ Friend Class SavedFilter2
         Else
 
             If String.IsNullOrEmpty(strLogicalOperator) Then
-                If ADConnectionManager.BackEndDatabase = eBackendDatabase.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If String.Equals(strFilterConditionValue, "[Change made on]", StringComparison.InvariantCultureIgnoreCase) Then
                         strChangedOnFormattedDateValue = CDate(strDateValue)
                         strFormattedDateValue = strFilterConditionValue & Space(1) & strOperator & Space(1) & "#" & strChangedOnFormattedDateValue.ToString("yyyy-MM-dd hh:mm:ss tt") & "#"
@@ -799,7 +799,7 @@ Friend Class SavedFilter2
                     strFormattedDateValue = strFilterConditionValue & Space(1) & strOperator & Space(1) & Quotes(strDateValue)
                 End If
             Else
-                If ADConnectionManager.BackEndDatabase = eBackendDatabase.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If String.Equals(strFilterConditionValue, "[Change made on]", StringComparison.InvariantCultureIgnoreCase) Then
                         dtAfterProcessingChangedOn = CDate(strDateValue)
                         strFormattedDateValue = strLogicalOperator & strFilterConditionValue & Space(1) & strOperator & Space(1) & "#" & dtAfterProcessingChangedOn.ToString("yyyy-MM-dd hh:mm:ss tt") & "#"
@@ -972,7 +972,7 @@ ErrHandler:
 
             Dim strQuery As String
 
-            If ADConnectionManager.BackEndDatabase = eBackendDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 If OpenOLEDBConnection(oleConnection, MDBFileName) = True Then
 
                     strQuery = "Select [Filter Name] from [" &
@@ -993,7 +993,7 @@ ErrHandler:
                         End If
                     End If
                 End If
-            ElseIf (ADConnectionManager.BackEndDatabase = eBackendDatabase.MSSQLServer) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                 If OpenSQLConnectionEx(SQLDBName, sqlConn, "", "") = True Then
                     'prepare the filter from sql table
                     strQuery = "Select [Filter Name] from [" &
@@ -1138,7 +1138,7 @@ ErrHandler:
 
         strQuery = strQuery & " AND [Report ID] = " & Quotes(strReportID.ToString())
 
-        If ADConnectionManager.BackEndDatabase = eBackendDatabase.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             If OpenOLEDBConnection(oleConnection, MDBFileName) = True Then
                 oleDataReader = OpenMDBDataReaderWithQuery(strQuery, oleConnection, "GetFilterColumnsList")
@@ -1248,7 +1248,7 @@ ErrHandler:
             strQuery = strQuery & "AND [Report ID] = " & Quotes(strReportID.ToString)
 
             'get the filter conditions
-            If ADConnectionManager.BackEndDatabase = eBackendDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 'open the database connection
                 If OpenOLEDBConnection(oleConn, MDBFileName) = True Then
@@ -1303,7 +1303,7 @@ ErrHandler:
                     blnSuccess = True
                     varFilterConditions = varConditions
                 End If
-            ElseIf (ADConnectionManager.BackEndDatabase = eBackendDatabase.MSSQLServer) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
 
                 'Open SQLConnection
 

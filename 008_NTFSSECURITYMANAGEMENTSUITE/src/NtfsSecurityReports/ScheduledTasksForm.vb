@@ -123,19 +123,19 @@ ErrHandler:
         Dim strTableResName As String = String.Empty
         ' Access opens the file-based schedule database. SQL Server opens the shared database and
         ' needs the table-res name to build the prefixed table name.
-        If ADConnectionManager.BackEndDatabase = BackEndDB.MsAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             dbObj = CreateObject("ADODB.Connection")
             blnWasOpened = ReportHelpers.OpenConnection(dbObj, StartupModule.Gobj_Manager_DataHandler.DbName("Schedule"))
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             blnWasOpened = ReportHelpers.OpenDBConnectionEx(dbObj, StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Schedule"))
             strTableResName = StartupModule.Gobj_Manager_DataHandler.GetTableResName("Schedule")
         End If
         If blnWasOpened Then
-            If ADConnectionManager.BackEndDatabase = BackEndDB.MsAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rst = CreateObject("ADODB.Recordset")
-                blnRsOpen = ReportHelpers.OpenRecordSet(rst, "Select distinct [Export Path] from tblManagerScheduledReports Where TaskName = " & ReportHelpers.Quotes(strTaskName), dbObj, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SQLServer Then
-                blnRsOpen = mGlob.OpenRecordsetEx(dbObj, rst, "Select distinct [Export Path] from [" & ADConnectionManager.GetSQLTablesName & strTableResName & "tblManagerScheduledReports] Where TaskName = " & ReportHelpers.Quotes(strTaskName))
+                blnRsOpen = ReportHelpers.OpenRecordSet(rst, "Select distinct [Export Path] from tblManagerScheduledReports Where TaskName = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName), dbObj, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+                blnRsOpen = mGlob.OpenRecordsetEx(dbObj, rst, "Select distinct [Export Path] from [" & ADConnectionManager.GetSQLTablesName & strTableResName & "tblManagerScheduledReports] Where TaskName = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             End If
             If blnRsOpen Then
                 If Not rst.EOF Then
@@ -143,13 +143,13 @@ ErrHandler:
                 End If
                 ' Each recordset and connection is closed with the helper that matches the way it
                 ' was opened.
-                If ADConnectionManager.BackEndDatabase = BackEndDB.MsAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(rst, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(rst)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = BackEndDB.MsAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(dbObj)
             Else
                 ReportHelpers.CloseDBConnectionEx(dbObj)
@@ -194,12 +194,12 @@ ErrHandler:
 
         Me.tvwEnterprise.Nodes.Clear()
         nRoot = Me.tvwEnterprise.Nodes.Add("", "Scheduled Tasks", "tasks")
-        If ADConnectionManager.BackEndDatabase = BackEndDB.MsAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             dbObj = CreateObject("ADODB.Connection")
             rst = CreateObject("ADODB.Recordset")
             ReportHelpers.OpenConnection(dbObj, StartupModule.Gobj_Manager_DataHandler.DbName("Schedule"))
             ReportHelpers.OpenRecordSet(rst, "Select * From tblScheduleMain", dbObj, ReportHelpers.CursorTypes.adOpenDynamic, ReportHelpers.LockTypes.adLockPessimistic)
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.OpenDBConnectionEx(dbObj, StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Schedule")) = True Then
                 strTableResName = StartupModule.Gobj_Manager_DataHandler.GetTableResName("Schedule")
                 mGlob.OpenRecordsetEx(dbObj, rst, "Select * From [" & ADConnectionManager.GetSQLTablesName & strTableResName & "tblScheduleMain]")
@@ -214,18 +214,18 @@ ErrHandler:
             ' scheduler no longer knows.
             TaskName = ScheduleObj.Job(rst("TaskName").value)
             If Err.Number <> 0 Then
-                If ADConnectionManager.BackEndDatabase = BackEndDB.MsAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Only tblScheduleMain, tblManagerScheduledReports and tblSchedules are pruned
                     ' here. DeleteScheduledTask clears the full set of per-task tables.
-                    ReportHelpers.DeleteTableRows("tblScheduleMain", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & ReportHelpers.Quotes(rst("TaskName")))
-                    ReportHelpers.DeleteTableRows("tblManagerScheduledReports", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & ReportHelpers.Quotes(rst("TaskName")))
-                    ReportHelpers.DeleteTableRows("tblSchedules", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & ReportHelpers.Quotes(rst("TaskName").Value))
-                ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SQLServer Then
+                    ReportHelpers.DeleteTableRows("tblScheduleMain", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(rst("TaskName")))
+                    ReportHelpers.DeleteTableRows("tblManagerScheduledReports", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(rst("TaskName")))
+                    ReportHelpers.DeleteTableRows("tblSchedules", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(rst("TaskName").Value))
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ' The SQL Server branch deletes from the "Info"-prefixed tables in
                     ' GetSQLDBName, not from the table-res-name tables that the read above used.
-                    ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblScheduleMain]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & ReportHelpers.Quotes(rst("TaskName")))
-                    ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblManagerScheduledReports]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & ReportHelpers.Quotes(rst("TaskName")))
-                    ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblSchedules]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & ReportHelpers.Quotes(rst("TaskName").Value))
+                    ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblScheduleMain]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(rst("TaskName")))
+                    ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblManagerScheduledReports]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(rst("TaskName")))
+                    ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblSchedules]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(rst("TaskName").Value))
                 End If
             Else
                 Call Err.Clear()
@@ -289,12 +289,12 @@ ErrHandler:
             mGlob.WriteToLog(Err.Number, Err.Description, "frmScheduleTask", "FillTreeWithTasks - retrieve RunAs")
             Exit Sub
         End If
-        If ADConnectionManager.BackEndDatabase = BackEndDB.MsAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             dbObj = CreateObject("ADODB.Connection")
             Schedule = CreateObject("ADODB.Recordset")
             ReportHelpers.OpenConnection(dbObj, StartupModule.Gobj_Manager_DataHandler.DbName("Schedule"))
             ReportHelpers.OpenRecordSet(Schedule, "Select * From tblScheduleMain", dbObj, ReportHelpers.CursorTypes.adOpenDynamic, ReportHelpers.LockTypes.adLockPessimistic)
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.OpenDBConnectionEx(dbObj, StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Schedule")) = True Then
                 strTableResName = StartupModule.Gobj_Manager_DataHandler.GetTableResName("Schedule")
                 mGlob.OpenRecordsetEx(dbObj, Schedule, "Select * From [" & ADConnectionManager.GetSQLTablesName & strTableResName & "tblScheduleMain]")
@@ -360,10 +360,10 @@ ErrHandler:
 
         ScheduleObj = Nothing
         TaskDetails = Nothing
-        If ADConnectionManager.BackEndDatabase = BackEndDB.MsAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ReportHelpers.CloseRecordset(Schedule, True)
             ReportHelpers.CloseConnection(dbObj)
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ReportHelpers.CloseRecordsetEx(Schedule)
             ReportHelpers.CloseDBConnectionEx(dbObj)
         End If
@@ -941,7 +941,7 @@ ErrHandler:
         Dim strTaskName As String = selectedNode.Text
         ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called whichever
         ' backend is in use.
-        Dim DBName As String = IIf(ADConnectionManager.BackEndDatabase = BackEndDB.MsAccess, StartupModule.Gobj_Manager_DataHandler.DbName("Schedule"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Schedule"))
+        Dim DBName As String = IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.Gobj_Manager_DataHandler.DbName("Schedule"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Schedule"))
         strTableResName = StartupModule.Gobj_Manager_DataHandler.GetTableResName("Schedule")
         ' Fills ReportType and the two list-selection flags for this task. cmdEditServ does not
         ' refresh the flags itself; it copies the values left here by the last ShowLowerFrame.
@@ -961,10 +961,10 @@ ErrHandler:
 
         Me.Cursor = Cursors.Default
         objAnalyser = Nothing
-        If ADConnectionManager.BackEndDatabase = BackEndDB.MsAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ReportHelpers.CloseRecordset(rst, True)
             ReportHelpers.CloseConnection(dbObj)
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ReportHelpers.CloseRecordsetEx(rst)
             ReportHelpers.CloseDBConnectionEx(dbObj)
         End If
@@ -1017,7 +1017,7 @@ ErrHandler:
         Dim lerrno As Integer = Err.Number
         Dim lErrDesc As String = Err.Description
         mGlob.WriteToLog(lerrno, lErrDesc, "frmScheduleTask", "OpenExportFolder")
-        MsgBox("The export folder " & ReportHelpers.Quotes(sFolderToOpen) & " refers to a location that is unavailable.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, mVariables.GStr_MsgCap)
+        MsgBox("The export folder " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sFolderToOpen) & " refers to a location that is unavailable.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, mVariables.GStr_MsgCap)
         Exit Sub
 
     End Sub
@@ -1057,7 +1057,7 @@ ErrHandler:
         Dim lerrno As Integer = Err.Number
         Dim lErrDesc As String = Err.Description
         mGlob.WriteToLog(lerrno, lErrDesc, "frmScheduleTask", "OpenExportStatusFile")
-        MsgBox("The export folder " & ReportHelpers.Quotes(sFolderToOpen) & " refers to a location that is unavailable.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, mVariables.GStr_MsgCap)
+        MsgBox("The export folder " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sFolderToOpen) & " refers to a location that is unavailable.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, mVariables.GStr_MsgCap)
         Exit Sub
 
     End Sub
@@ -1094,7 +1094,7 @@ ErrHandler:
         Dim lerrno As Integer = Err.Number
         Dim lErrDesc As String = Err.Description
         mGlob.WriteToLog(lerrno, lErrDesc, "frmScheduleTask", "OpenExportStatusFile")
-        MsgBox("The export folder " & ReportHelpers.Quotes(sFolderToOpen) & " refers to a location that is unavailable.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, mVariables.GStr_MsgCap)
+        MsgBox("The export folder " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sFolderToOpen) & " refers to a location that is unavailable.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, mVariables.GStr_MsgCap)
         Exit Sub
 
     End Sub
@@ -1130,7 +1130,7 @@ ErrHandler:
         Dim lerrno As Integer = Err.Number
         Dim lErrDesc As String = Err.Description
         mGlob.WriteToLog(lerrno, lErrDesc, "frmScheduleTask", "OpenExportStatusFile")
-        MsgBox("The export folder " & ReportHelpers.Quotes(sFolderToOpen) & " refers to a location that is unavailable.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, mVariables.GStr_MsgCap)
+        MsgBox("The export folder " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sFolderToOpen) & " refers to a location that is unavailable.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, mVariables.GStr_MsgCap)
         Exit Sub
 
     End Sub
@@ -1168,7 +1168,7 @@ ErrHandler:
         Dim Rst As Object = Nothing
 
 
-        If ADConnectionManager.BackEndDatabase = BackEndDB.MsAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             db = CreateObject("ADODB.Connection")
             blnWasOpened = ReportHelpers.OpenConnection(db, sDatabase)
         Else
@@ -1176,22 +1176,22 @@ ErrHandler:
         End If
 
         If blnWasOpened Then
-            If ADConnectionManager.BackEndDatabase = BackEndDB.MsAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Rst = CreateObject("ADODB.Recordset")
-                blnRsOpen = ReportHelpers.OpenRecordSet(Rst, "Select [Export Format] from [tblManagerScheduledReports] where taskname=" & ReportHelpers.Quotes(sTaskName), db, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
+                blnRsOpen = ReportHelpers.OpenRecordSet(Rst, "Select [Export Format] from [tblManagerScheduledReports] where taskname=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName), db, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
             Else
                 blnRsOpen = mGlob.OpenRecordsetEx(db, Rst, "Select [Export Format] from [" & ADConnectionManager.GetSQLTablesName & _
-                                            strTableResName & "tblManagerScheduledReports] where taskname=" & ReportHelpers.Quotes(sTaskName))
+                                            strTableResName & "tblManagerScheduledReports] where taskname=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
             End If
             If blnRsOpen Then
                 strExportFormat = CStr(Rst("Export Format").value)
-                If ADConnectionManager.BackEndDatabase = BackEndDB.MsAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(Rst, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(Rst)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = BackEndDB.MsAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(db)
             Else
                 ReportHelpers.CloseDBConnectionEx(db)
@@ -1215,7 +1215,7 @@ ErrHandler:
         Else
             If flxSchDetails.SelectedRows(0).Cells(0).Value <> "" Then strTaskName = flxSchDetails.SelectedRows(0).Cells(0).Value
         End If
-        If Not ReportHelpers.ISEmpty(strTaskName) Then
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strTaskName) Then
             If MsgBox("Are you sure you want to delete the task '" & strTaskName & "'?", MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, mVariables.GStr_MsgCap) = MsgBoxResult.No Then Exit Sub
 
             ' Order matters. The task is removed from the scheduler and the tables first, then the
@@ -1257,43 +1257,43 @@ ErrHandler:
             ScheduleObj = Nothing
             ' Every per-task table is cleared by TaskName. A table added for task data has to be
             ' added to both the Access and the SQL Server list.
-            If ADConnectionManager.BackEndDatabase = BackEndDB.MsAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
-                Call ReportHelpers.DeleteTableRows("tblScheduleMain", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                Call ReportHelpers.DeleteTableRows("tblSchedules", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                Call ReportHelpers.DeleteTableRows("tblManagerScheduledReports", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName] = " & ReportHelpers.Quotes(sTaskName))
-                Call ReportHelpers.DeleteTableRows("tblHostsListForObjectEnum", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                Call ReportHelpers.DeleteTableRows("tblManagerSharedFoldersList", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                Call ReportHelpers.DeleteTableRows("tblManagerAccountsList", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                Call ReportHelpers.DeleteTableRows("tblManagerPermissions", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                Call ReportHelpers.DeleteTableRows("tblManagerAceTypes", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                Call ReportHelpers.DeleteTableRows("tblManagerApplyontoOption", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                Call ReportHelpers.DeleteTableRows("tblManagerSelectedApplyRules", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                Call ReportHelpers.DeleteTableRows("tblRevokeManageroptions", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                Call ReportHelpers.DeleteTableRows("tblRevokeManagerOrphanedSIDs", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                Call ReportHelpers.DeleteTableRows("tblRevokeManagerSharedFoldersList", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                Call ReportHelpers.DeleteTableRows("tblRevokeManagerAccountsList", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                Call ReportHelpers.DeleteTableRows("tblRevokeManagerPermissions", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                Call ReportHelpers.DeleteTableRows("tblRevokeManagerAceTypes", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                Call ReportHelpers.DeleteTableRows("tblRevokeManagerFolderSearch", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                Call ReportHelpers.DeleteTableRows("tblRevokeManagerFolderLevels", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
+                Call ReportHelpers.DeleteTableRows("tblScheduleMain", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                Call ReportHelpers.DeleteTableRows("tblSchedules", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                Call ReportHelpers.DeleteTableRows("tblManagerScheduledReports", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                Call ReportHelpers.DeleteTableRows("tblHostsListForObjectEnum", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                Call ReportHelpers.DeleteTableRows("tblManagerSharedFoldersList", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                Call ReportHelpers.DeleteTableRows("tblManagerAccountsList", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                Call ReportHelpers.DeleteTableRows("tblManagerPermissions", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                Call ReportHelpers.DeleteTableRows("tblManagerAceTypes", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                Call ReportHelpers.DeleteTableRows("tblManagerApplyontoOption", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                Call ReportHelpers.DeleteTableRows("tblManagerSelectedApplyRules", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                Call ReportHelpers.DeleteTableRows("tblRevokeManageroptions", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                Call ReportHelpers.DeleteTableRows("tblRevokeManagerOrphanedSIDs", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                Call ReportHelpers.DeleteTableRows("tblRevokeManagerSharedFoldersList", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                Call ReportHelpers.DeleteTableRows("tblRevokeManagerAccountsList", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                Call ReportHelpers.DeleteTableRows("tblRevokeManagerPermissions", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                Call ReportHelpers.DeleteTableRows("tblRevokeManagerAceTypes", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                Call ReportHelpers.DeleteTableRows("tblRevokeManagerFolderSearch", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                Call ReportHelpers.DeleteTableRows("tblRevokeManagerFolderLevels", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
             Else
-                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblScheduleMain]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblSchedules]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblManagerScheduledReports]", ADConnectionManager.GetSQLDBName, "[TaskName] = " & ReportHelpers.Quotes(sTaskName))
-                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblHostsListForObjectEnum]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblManagerSharedFoldersList]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblManagerAccountsList]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblManagerAceTypes]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblManagerApplyontoOption]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblManagerSelectedApplyRules]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblRevokeManageroptions]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblRevokeManagerOrphanedSIDs]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblRevokeManagerSharedFoldersList]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblRevokeManagerAccountsList]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblRevokeManagerAceTypes]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblRevokeManagerFolderSearch]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
-                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblRevokeManagerFolderLevels]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & ReportHelpers.Quotes(sTaskName))
+                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblScheduleMain]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblSchedules]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblManagerScheduledReports]", ADConnectionManager.GetSQLDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblHostsListForObjectEnum]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblManagerSharedFoldersList]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblManagerAccountsList]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblManagerAceTypes]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblManagerApplyontoOption]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblManagerSelectedApplyRules]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblRevokeManageroptions]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblRevokeManagerOrphanedSIDs]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblRevokeManagerSharedFoldersList]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblRevokeManagerAccountsList]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblRevokeManagerAceTypes]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblRevokeManagerFolderSearch]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
+                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "InfotblRevokeManagerFolderLevels]", ADConnectionManager.GetSQLDBName, "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTaskName))
             End If
             ManageRowsVisibility((flxSchDetails.RowCount <= 1))
         End With
@@ -1466,15 +1466,15 @@ ErrHandler:
         Else
             reportname = CStr(flxSchDetails.SelectedRows(0).Cells(0).Value)
         End If
-        My.Forms.MainForm.msg.Text = "Loading details of " & ReportHelpers.Quotes(reportname) & "..."
+        My.Forms.MainForm.msg.Text = "Loading details of " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(reportname) & "..."
 
-        Dim DBName As String = IIf(ADConnectionManager.BackEndDatabase = BackEndDB.MsAccess, StartupModule.Gobj_Manager_DataHandler.DbName("Schedule"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Schedule"))
+        Dim DBName As String = IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.Gobj_Manager_DataHandler.DbName("Schedule"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Schedule"))
         strTableResName = StartupModule.Gobj_Manager_DataHandler.GetTableResName("Schedule")
         ReportHelpers.GetManagerScheduledReportUserAndShareListSelectionProperties(reportname, DBName, strTableResName, ReportType, Nothing, Nothing)
         ' IIf evaluates both database-name arguments here as well. Passing the TaskExportFormat
         ' property to a ByRef parameter makes VB copy the value read back into the property after
         ' the call.
-        GetTaskInformation(reportname, IIf(ADConnectionManager.BackEndDatabase = BackEndDB.MsAccess, StartupModule.Gobj_Manager_DataHandler.DbName("Schedule"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Schedule")), mScheduleSettings.TaskExportFormat, strTableResName)
+        GetTaskInformation(reportname, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.Gobj_Manager_DataHandler.DbName("Schedule"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Schedule")), mScheduleSettings.TaskExportFormat, strTableResName)
 
         ' Reset before the edit fields are set; TaskExportFormat was read before this call.
         mScheduleSettings.Initialize()

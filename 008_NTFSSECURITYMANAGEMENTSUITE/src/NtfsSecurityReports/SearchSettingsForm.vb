@@ -191,9 +191,9 @@ ErrHandler:
 
         ' A blank or whitespace-only report name filters by ReportID alone.
         If Len(Trim(pstrReportName)) Then
-            strSQL = "Select [Account Name] from [tblAccountsList] " & "where [TaskName] = " & ReportHelpers.Quotes(pstrReportName) & " And [ReportID] = " & ReportHelpers.Quotes(pstrReportID)
+            strSQL = "Select [Account Name] from [tblAccountsList] " & "where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(pstrReportName) & " And [ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(pstrReportID)
         Else
-            strSQL = "Select [Account Name] from [tblAccountsList] " & "where [ReportID] = " & ReportHelpers.Quotes(pstrReportID)
+            strSQL = "Select [Account Name] from [tblAccountsList] " & "where [ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(pstrReportID)
         End If
 
         cnLocal = CreateObject("ADODB.Connection")
@@ -234,9 +234,9 @@ ErrHandler:
 
 
         If Len(Trim(pstrReportName)) Then
-            strSQL = "Select [Folder Path],[Folder Level], [Include subFolders] from [tblSharedFoldersList] " & "where [TaskName] = " & ReportHelpers.Quotes(pstrReportName) & " And [ReportID] = " & ReportHelpers.Quotes(pstrReportID)
+            strSQL = "Select [Folder Path],[Folder Level], [Include subFolders] from [tblSharedFoldersList] " & "where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(pstrReportName) & " And [ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(pstrReportID)
         Else
-            strSQL = "Select [Folder Path],[Folder Level], [Include subFolders] from [tblSharedFoldersList] " & "where [ReportID] = " & ReportHelpers.Quotes(pstrReportID)
+            strSQL = "Select [Folder Path],[Folder Level], [Include subFolders] from [tblSharedFoldersList] " & "where [ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(pstrReportID)
         End If
 
         cnLocal = CreateObject("ADODB.Connection")
@@ -779,7 +779,7 @@ ErrHandler:
             ' The backend test is repeated at 873, 893 and 900. Each connection and recordset is
             ' closed by the helper matching how it was opened, so these branches have to stay in
             ' step.
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.enumDBBackEndType.Access Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 cnLocal = CreateObject("ADODB.Connection")
                 'Open database
                 blnResult = ReportHelpers.OpenConnection(cnLocal, StartupModule.GObj_DataHandler.DbName("Power Search"))
@@ -789,13 +789,13 @@ ErrHandler:
 
             If blnResult = True Then
 
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.enumDBBackEndType.Access Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsLocal = CreateObject("ADODB.Recordset")
-                    blnOpen = ReportHelpers.OpenRecordSet(rsLocal, "Select * from [tblExactAccountsList] where [TaskName]=" & ReportHelpers.Quotes(ReportName), cnLocal, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
+                    blnOpen = ReportHelpers.OpenRecordSet(rsLocal, "Select * from [tblExactAccountsList] where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReportName), cnLocal, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 Else
                     ' On the SQL backend the table name is one bracketed identifier: the tables
                     ' prefix, then the "Power Search" resource prefix, then tblExactAccountsList.
-                    blnOpen = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(cnLocal, rsLocal, "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & StartupModule.GObj_DataHandler.GetTableResName("Power Search") & "tblExactAccountsList] where [TaskName]=" & ReportHelpers.Quotes(ReportName))
+                    blnOpen = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(cnLocal, rsLocal, "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & StartupModule.GObj_DataHandler.GetTableResName("Power Search") & "tblExactAccountsList] where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReportName))
                 End If
 
                 If blnOpen = True Then
@@ -814,14 +814,14 @@ ErrHandler:
                         ShowExactAccount = rsLocal("ShowExactAccount").value.ToString
                         ReportID = rsLocal("ReportID").value.ToString
                     End If
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.enumDBBackEndType.Access Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(rsLocal, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(rsLocal)
                     End If
                 End If
 
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.enumDBBackEndType.Access Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(cnLocal)
                 Else
                     ReportHelpers.CloseDBConnectionEx(cnLocal)

@@ -729,7 +729,7 @@ EH:
             If objConnection.Tables.Count <= 0 Then
                 Return strStr
             End If
-            objRows = objConnection.Tables("Database Details").Select("[DATABASE]<>" & ReportHelpers.Quotes(""))
+            objRows = objConnection.Tables("Database Details").Select("[DATABASE]<>" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(""))
             For Each dr In objRows
                 strStr = dr("DATABASE").ToString()
                 blnIsWindows = CBool(dr("Iswindows").ToString())
@@ -768,7 +768,7 @@ EH:
             If objConnection.Tables.Count <= 0 Then
                 Return strStr
             End If
-            objRows = objConnection.Tables("Database Details").Select("[ShowModules]<>" & ReportHelpers.Quotes(""))
+            objRows = objConnection.Tables("Database Details").Select("[ShowModules]<>" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(""))
             For Each dr In objRows
                 strStr = dr("ShowModules").ToString()
                 Return strStr
@@ -802,7 +802,7 @@ EH:
             End If
             objConnection.ReadXml(FilePath)
             If objConnection.Tables.Count <= 0 Then Return blnIsReadSuceess
-            objRows = objConnection.Tables("Database Details").Select("[DATABASE]<>" & ReportHelpers.Quotes(""))
+            objRows = objConnection.Tables("Database Details").Select("[DATABASE]<>" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(""))
             For Each dr In objRows
                 strStr = dr("DATABASE").ToString()
                 LastlogonFilterDate = CInt(dr("LastlogonFilterDate"))
@@ -837,7 +837,7 @@ EH:
             End If
             objConnection.ReadXml(FilePath)
             If objConnection.Tables.Count <= 0 Then Return blnIsReadSuceess
-            objRows = objConnection.Tables("Database Details").Select("[DATABASE]<>" & ReportHelpers.Quotes(""))
+            objRows = objConnection.Tables("Database Details").Select("[DATABASE]<>" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(""))
             For Each dr In objRows
                 strStr = dr("DATABASE").ToString()
                 EnumMode = CInt(dr("EnumMode"))
@@ -871,7 +871,7 @@ EH:
             End If
             objConnection.ReadXml(FilePath)
             If objConnection.Tables.Count <= 0 Then Return blnIsReadSuceess
-            objRows = objConnection.Tables("Database Details").Select("[DATABASE]<>" & ReportHelpers.Quotes(""))
+            objRows = objConnection.Tables("Database Details").Select("[DATABASE]<>" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(""))
             For Each dr In objRows
                 strStr = dr("DATABASE").ToString()
                 If objConnection.Tables("Database Details").Columns.Contains("IsADDomainControllers") Then

@@ -74,7 +74,7 @@ Friend Class frmSplash
 
         ' Any licence type not matched below adds only the module name and ": ".
         If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.vsdDemo Then
-            If Not ReportHelpers.ISEmpty(mGlob.gstrLicenseDisplayName) Then
+            If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(mGlob.gstrLicenseDisplayName) Then
                 gstrLicenseInfo = gstrLicenseInfo & mGlob.gstrLicenseDisplayName
             End If
         ElseIf mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.vsdRestrictedDemo Or mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.vsdEval Then
