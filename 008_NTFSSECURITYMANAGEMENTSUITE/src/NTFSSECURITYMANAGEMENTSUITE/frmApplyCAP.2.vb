@@ -484,7 +484,7 @@ L_All_Set:
         ' present, still lets the grid row be added.
         On Error Resume Next
 
-        If gFennodexEvalType = FENNODEXEvalType.Domain Then
+        If gFennodexEvalType = FENNODEXEvalType.Evaluation Then
             _isApplyToSubfolders = True
 
         Else

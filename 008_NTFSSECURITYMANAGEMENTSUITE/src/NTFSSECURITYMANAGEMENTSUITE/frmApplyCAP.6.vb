@@ -51,7 +51,7 @@ Partial Public Class frmApplyCAP
         Me._evalLimitShown = False
         ' When this flag is set, the grid is capped at five rows below. When it is clear, every
         ' saved folder is added.
-        If gFennodexEvalType = FENNODEXEvalType.Yes Then
+        If gFennodexEvalType = FENNODEXEvalType.Evaluation Then
             Me._isApplyToSubfolders = True
         Else
             Me._isApplyToSubfolders = False

@@ -203,7 +203,7 @@ Public Class frmCAPHistory
         ' The back end is forced to the local database while a button is handled. dbflag restores
         ' the value 1 on the normal path and again after Err_Handler.
         ADConnectionManager.BackEndDatabase = 0
-        If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Eval Then Isvssevaluationmode = True Else Isvssevaluationmode = False
+        If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Evaluation Then Isvssevaluationmode = True Else Isvssevaluationmode = False
 
         Select Case data.Name
             Case "refreshex"

@@ -272,7 +272,7 @@ Partial Public Class frmManageSharePermissionWizard
         On Error Resume Next
 
         ' Only the limited evaluation type is capped; every other type adds without limit.
-        If NTFSSecurityManagementSuiteCommon.mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Limited Then
+        If NTFSSecurityManagementSuiteCommon.mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Evaluation Then
             _isEvaluationLimited = True
         Else
             _isEvaluationLimited = False

@@ -145,7 +145,7 @@ ErrHand:
             lstindex.Clear()
             SelectedAccount.Clear()
             _evalLimitWarned = False
-            If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.FENNODEX_Eval Then
+            If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Evaluation Then
                 _isEvalVersion = True
             Else
                 _isEvalVersion = False
@@ -368,7 +368,7 @@ Fin:
         Dim objmessageboxresult As MsgBoxResult
         Try
             _evalLimitWarned = False
-            If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.FENNODEX_Eval Then
+            If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Evaluation Then
                 _isEvalVersion = True
             Else
                 _isEvalVersion = False

@@ -290,7 +290,7 @@ Partial Public Class frmModifyPermissions
             strsharename = LastSelectedPath
 
             _evalLimitWarned = False
-            If gFennodexEvalType = FENNODEXEvalType.FENNODEXEvalTypeEvaluation Then _isEvalVersion = True Else _isEvalVersion = False
+            If gFennodexEvalType = FENNODEXEvalType.Evaluation Then _isEvalVersion = True Else _isEvalVersion = False
 
             ' Evaluation builds jump ahead to the quota check at loc_EvalBypass, which returns
             ' here only while under the cap. Other builds go straight on to the wizard.

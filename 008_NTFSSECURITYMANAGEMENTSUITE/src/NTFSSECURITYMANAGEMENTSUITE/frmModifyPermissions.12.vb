@@ -48,7 +48,7 @@ Partial Public Class frmModifyPermissions
             Dim r As DataGridViewRow
 
             _evalLimitWarned = False
-            If gFennodexEvalType = FENNODEXEvalType.FennodexEvaluationVersion Then
+            If gFennodexEvalType = FENNODEXEvalType.Evaluation Then
                 _isEvalVersion = True
             Else
                 _isEvalVersion = False
@@ -330,7 +330,7 @@ NextStep:
             BRSelectionInfoObject.IsDialogCancelled = True
 
             _evalLimitWarned = False
-            If gFennodexEvalType = FENNODEXEvalType.FennodexEvaluationVersion Then
+            If gFennodexEvalType = FENNODEXEvalType.Evaluation Then
                 _isEvalVersion = True
             Else
                 _isEvalVersion = False

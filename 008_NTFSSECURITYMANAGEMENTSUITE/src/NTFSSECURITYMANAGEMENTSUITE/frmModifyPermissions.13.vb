@@ -40,7 +40,7 @@ Partial Public Class frmModifyPermissions
             selectedIndexFrmReplace.SharePath = sharename
 
             ' Trial status is checked again on each click, not cached from a previous one.
-            If gFennodexEvalType = FENNODEXEvalType.TrialVersion Then
+            If gFennodexEvalType = FENNODEXEvalType.Evaluation Then
                 _isEvalVersion = True
 
             Else
@@ -295,7 +295,7 @@ NextReplace:
             PermissionChangeinfo.SelectedAccountsid = Me.selectedaccountSid
             selectedIndexFrmReplace.SharePath = sharename
 
-            If gFennodexEvalType = FENNODEXEvalType.TrialVersion Then
+            If gFennodexEvalType = FENNODEXEvalType.Evaluation Then
                 _isEvalVersion = True
 
             Else

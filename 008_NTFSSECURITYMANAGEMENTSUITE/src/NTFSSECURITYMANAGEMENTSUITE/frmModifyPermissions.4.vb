@@ -458,7 +458,7 @@ Partial Public Class frmModifyPermissions
             StrObjectpath = shareEnum.Shares(0).sharepath
             _evalLimitWarned = False
 
-            If gFennodexEvalType = FENNODEXEvalType.Evaluvation Then
+            If gFennodexEvalType = FENNODEXEvalType.Evaluation Then
                 _isEvalVersion = True
             Else
                 _isEvalVersion = False

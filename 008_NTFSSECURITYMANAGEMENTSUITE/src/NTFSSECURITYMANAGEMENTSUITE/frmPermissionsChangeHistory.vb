@@ -176,7 +176,7 @@ Public Class frmPermissionsChangeHistory
         End If
         NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0
 
-        If NTFSSecurityManagementSuiteCommon.mGlob.gFennodexEvalType = NTFSSecurityManagementSuiteCommon.mGlob.FENNODEXEvalType.EvalOn Then
+        If NTFSSecurityManagementSuiteCommon.mGlob.gFennodexEvalType = NTFSSecurityManagementSuiteCommon.mGlob.FENNODEXEvalType.Evaluation Then
             bln1EvaluationMode = True
         Else
             bln1EvaluationMode = False

@@ -76,7 +76,7 @@ Partial Public Class frmReplacePermissionsWizard
         ' The flag is reset on every load, so the evaluation limit message appears at most once
         ' per call, however many rows go past the limit of 5.
         _evaluationLimitShown = False
-        If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Eval Then
+        If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Evaluation Then
             _isEvaluationMode = True
         Else
             _isEvaluationMode = False

@@ -20,7 +20,7 @@ Partial Public Class frmReplacePermissionsWizard
 
             ' Evaluation mode is read again on every call, so a change in mGlob.gFennodexEvalType
             ' applies to the next folder added.
-            If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.FENNODEXEval Then
+            If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Evaluation Then
                 _isEvaluationMode = True
             Else
                 _isEvaluationMode = False
@@ -319,7 +319,7 @@ Partial Public Class frmReplacePermissionsWizard
         ' grid lookup for an existing path is made before adding.
         On Error Resume Next
 
-        If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.FENNODEXEval Then
+        If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Evaluation Then
             _isEvaluationMode = True
         Else
             _isEvaluationMode = False

@@ -231,7 +231,7 @@ ErrImport:
             Dim blnIncludeSubFolder As Boolean
 
             ' The edition is checked on every call, so the limit follows the current gFennodexEvalType.
-            If gFennodexEvalType = FENNODEXEvalType.Eval Then
+            If gFennodexEvalType = FENNODEXEvalType.Evaluation Then
                 _isEvaluationVersion = True
             Else
                 _isEvaluationVersion = False

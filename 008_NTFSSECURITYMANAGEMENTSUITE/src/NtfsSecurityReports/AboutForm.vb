@@ -93,7 +93,7 @@ Namespace NtfsSecurityReports
 					' from Load or an earlier refresh.
 					cmdPurchase.Text = "&Purchase..."
 					
-				ElseIf gFennodexEvalType = FENNODEXEvalType.gFennodexEvalTypeLic Or gFennodexEvalType = FENNODEXEvalType.gFennodexEvalTypeLimited Then 
+				ElseIf gFennodexEvalType = FENNODEXEvalType.None Or gFennodexEvalType = FENNODEXEvalType.None Then 
 					
 					'For licensed version of the products
 					strText = "License Type: " & gstrLicenseDisplayName & vbCrLf & vbCrLf & "This product is licensed to: " & gstrCustomerName & vbCrLf & vbCrLf & gstrLicenseDescription
@@ -101,7 +101,7 @@ Namespace NtfsSecurityReports
 					cmdPurchase.Text = "&Upgrade..."
 					cmdPurchase.Tag = "http://www.pelvera.example"
 					
-				ElseIf gFennodexEvalType = FENNODEXEvalType.gFennodexEvalTypeNFRLic Then 
+				ElseIf gFennodexEvalType = FENNODEXEvalType.None Then 
 					strText = "You are on day" & Space(1)
 					AppendHighlightedText(txtLicenseInfo, strText, System.Drawing.Color.Black)
 					
@@ -125,7 +125,7 @@ Namespace NtfsSecurityReports
 					cmdPurchase.Text = "&Purchase..."
 					cmdPurchase.Tag = "http://www.pelvera.example"
 					
-				ElseIf gFennodexEvalType = FENNODEXEvalType.gFennodexEvalTypeEval Then 
+				ElseIf gFennodexEvalType = FENNODEXEvalType.Evaluation Then 
 					strText = "You are on day" & Space(1)
 					AppendHighlightedText(txtLicenseInfo, strText, System.Drawing.Color.Black)
 					

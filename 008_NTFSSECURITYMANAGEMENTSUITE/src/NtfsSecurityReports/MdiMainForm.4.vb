@@ -203,8 +203,8 @@ Partial Friend Class MainForm
 			Call CheckEval(False, strModuleString, strModuleCode)
 			
 			' if not FULL or ONE TIME then set the flag to false.
-			If (gFennodexEvalType = FENNODEXEvalType.enTrial) Or (gFennodexEvalType = FENNODEXEvalType.enTimeLimited) Then
-				If (Not (gFennodexEvalType = FENNODEXEvalType.enFull)) And Not gblnEvalExpired Then
+			If (gFennodexEvalType = FENNODEXEvalType.Evaluation) Or (gFennodexEvalType = FENNODEXEvalType.Evaluation) Then
+				If (Not (gFennodexEvalType = FENNODEXEvalType.None)) And Not gblnEvalExpired Then
 					bContinue = False
 				End If
 			End If
@@ -216,7 +216,7 @@ Partial Friend Class MainForm
 					GoTo NextModule
 				End If
 				
-				If (gFennodexEvalType = FENNODEXEvalType.enUserDefined) Then
+				If (gFennodexEvalType = FENNODEXEvalType.None) Then
 					bQuickScan = False
 				Else
 					bQuickScan = False

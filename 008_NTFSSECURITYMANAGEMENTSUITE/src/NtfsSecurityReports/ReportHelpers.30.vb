@@ -134,7 +134,7 @@ Partial Module ReportHelpers
             ' Evaluation mode is set only for the STD_EVAL licence type and is passed to the
             ' Mailer with the record limit.
             CheckEval(False, gstrCurrentModuleName, gstrCurrentModuleVersion)
-            If gFennodexEvalType = FENNODEXEvalType.STD_EVAL Then
+            If gFennodexEvalType = FENNODEXEvalType.Evaluation Then
                 isEvaluation = True
             Else
                 isEvaluation = False
@@ -308,7 +308,7 @@ Partial Module ReportHelpers
         Dim objmailer As Pelvera.DirectoryServices.Mailer
         Try
             CheckEval(False, gstrCurrentModuleName, gstrCurrentModuleVersion)
-            If gFennodexEvalType = FENNODEXEvalType.STD_EVAL Then
+            If gFennodexEvalType = FENNODEXEvalType.Evaluation Then
                 isEvaluation = True
             Else
                 isEvaluation = False

@@ -26,7 +26,7 @@ Partial Module ReportHelpers
             ' CheckEval is called before gFennodexEvalType is read, so the evaluation flag reflects
             ' that check.
             mGlob.CheckEval(False, gstrCurrentModuleName, gstrCurrentModuleVersion)
-            If gFennodexEvalType = FENNODEXEvalType.EvalType Then
+            If gFennodexEvalType = FENNODEXEvalType.Evaluation Then
                 bEvalVerion = True
             Else
                 bEvalVerion = False
@@ -217,7 +217,7 @@ Partial Module ReportHelpers
             ' CheckEval is called before gFennodexEvalType is read, as in
             ' ExportReportUsingReportServices.
             mGlob.CheckEval(False, gstrCurrentModuleName, gstrCurrentModuleVersion)
-            If gFennodexEvalType = FENNODEXEvalType.EvalType Then
+            If gFennodexEvalType = FENNODEXEvalType.Evaluation Then
                 bEvalVerion = True
             Else
                 bEvalVerion = False
@@ -360,7 +360,7 @@ Partial Module ReportHelpers
         Dim bRet As Boolean = False
         Dim ResultSelect As Short = 0
         Try
-            If gFennodexEvalType = FENNODEXEvalType.EvalType Then
+            If gFennodexEvalType = FENNODEXEvalType.Evaluation Then
                 bEvalVerion = True
             Else
                 bEvalVerion = False

@@ -36,7 +36,7 @@ Partial Module ReportHelpers
             CheckEval(False, gstrCurrentModuleName, gstrCurrentModuleVersion)
             ' gFennodexEvalType is read only after CheckEval has run. Only DiagFENNODEXEvaluation counts as
             ' evaluation here.
-            If gFennodexEvalType = mGlob.FENNODEXEvalType.DiagFENNODEXEvaluation Then
+            If gFennodexEvalType = mGlob.FENNODEXEvalType.Evaluation Then
                 blnEval = True
             Else
                 blnEval = False
@@ -188,7 +188,7 @@ Partial Module ReportHelpers
             'Check Evaluation period
 
             CheckEval(False, gstrCurrentModuleName, gstrCurrentModuleVersion)
-            If gFennodexEvalType = mGlob.FENNODEXEvalType.DiagFENNODEXEvaluation Then
+            If gFennodexEvalType = mGlob.FENNODEXEvalType.Evaluation Then
                 blnEval = True
             Else
                 blnEval = False

@@ -286,7 +286,7 @@ Partial Module ReportHelpers
             ' bEval is True only when gFennodexEvalType is unlicensed once CheckEval has run. It is
             ' passed to the mailer together with the record limit below.
             CheckEval(False, mVariables.gstrCurrentModuleName, mVariables.gstrCurrentModuleVersion)
-            If gFennodexEvalType = FENNODEXEvalType.mebUnlicenced Then
+            If gFennodexEvalType = FENNODEXEvalType.Evaluation Then
                 bEval = True
             Else
                 bEval = False

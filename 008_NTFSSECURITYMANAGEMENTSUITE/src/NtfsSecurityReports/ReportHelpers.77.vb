@@ -94,7 +94,7 @@ Partial Module ReportHelpers
             mGlob.CheckEval(False, "NTFS Change Auditor", "2.0.0")
 
 
-            If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Time Then
+            If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Evaluation Then
                 IsEvaluation = True
             Else
                 IsEvaluation = False
@@ -184,7 +184,7 @@ Partial Module ReportHelpers
             mGlob.CheckEval(False, "NTFS Change Auditor", "2.0.0")
 
 
-            If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Time Then
+            If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Evaluation Then
                 IsEvaluation = True
             Else
                 IsEvaluation = False
@@ -258,7 +258,7 @@ Partial Module ReportHelpers
         Dim objMain As Pelvera.ReportServices.Main = Nothing
         Try
             mGlob.CheckEval(False, "NTFS Change Auditor", "2.0.0")
-            If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Time Then
+            If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Evaluation Then
                 IsEvaluation = True
             Else
                 IsEvaluation = False
@@ -345,7 +345,7 @@ Partial Module ReportHelpers
         Try
             mGlob.CheckEval(False, "NTFS Change Auditor", "2.0.0")
 
-            If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Time Then
+            If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Evaluation Then
                 IsEvaluation = True
             Else
                 IsEvaluation = False

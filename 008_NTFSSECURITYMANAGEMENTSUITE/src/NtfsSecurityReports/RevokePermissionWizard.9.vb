@@ -330,7 +330,7 @@ Partial Friend Class RevokePermissionWizard
 
             ' The edition is read from gFennodexEvalType on every call, so it follows any change to
             ' that global.
-            If gFennodexEvalType = FENNODEXEvalType.NTFSMANAGEREVALUATION Then
+            If gFennodexEvalType = FENNODEXEvalType.Evaluation Then
                 _isEvaluationEdition = True
             Else
                 _isEvaluationEdition = False

@@ -474,7 +474,7 @@ EH:
         End If
         objARKInfo = Nothing
 
-        If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Trial Then
+        If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Evaluation Then
         End If
         frmSplash.Refresh()
         MainForm.ISPrinterAvailable = False
@@ -1026,7 +1026,7 @@ EH:
         End If
         objARKInfo = Nothing
 
-        If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Trial Then
+        If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Evaluation Then
 
         End If
         MainForm.ISPrinterAvailable = False

@@ -73,17 +73,17 @@ Friend Class frmSplash
         mGlob.gstrLicenseDescription = mGlob.gstrLicenseDescription.Replace("software", "module")
 
         ' Any licence type not matched below adds only the module name and ": ".
-        If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.vsdDemo Then
+        If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Evaluation Then
             If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(mGlob.gstrLicenseDisplayName) Then
                 gstrLicenseInfo = gstrLicenseInfo & mGlob.gstrLicenseDisplayName
             End If
-        ElseIf mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.vsdRestrictedDemo Or mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.vsdEval Then
+        ElseIf mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Evaluation Or mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Evaluation Then
             gstrLicenseInfo = gstrLicenseInfo & "This Module is licensed to: " & vbNewLine & mGlob.gstrCustomerName & vbNewLine & "(" & mGlob.gstrLicenseDisplayName & ")"
-        ElseIf mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.vsdNFRVersion Then
+        ElseIf mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.None Then
             gstrLicenseInfo = gstrLicenseInfo & "This NFR version is licensed to: " & vbNewLine & mGlob.gstrCustomerName & vbNewLine & "(" & mGlob.gstrLicenseDisplayName & ")"
-        ElseIf mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.vsdFree Then
+        ElseIf mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.None Then
             gstrLicenseInfo = gstrLicenseInfo & mGlob.gstrLicenseDisplayName
-        ElseIf mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.vsdConsultVersion Then
+        ElseIf mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.None Then
             gstrLicenseInfo = gstrLicenseInfo & "This consulting version is licensed to: " & vbNewLine & mGlob.gstrCustomerName & vbNewLine & "(" & mGlob.gstrLicenseDisplayName & ")"
         End If
 
