@@ -157,7 +157,7 @@ ThisError:
 
 #Region " Scheduler Task"
 
-    Private Function LoadScheduleTask(ByRef taskName As String, ByRef task As TaskDetails) As Boolean
+    Private Function LoadScheduleTask(ByRef taskName As String, ByRef task As ReportSettings) As Boolean
 
         ' With Resume Next, a failing statement is skipped. For example, a value outside a
         ' NumericUpDown's range leaves that control at the default set below.
@@ -285,7 +285,7 @@ ThisError:
     ''' The controls are reset whatever GetDefaultSchedule returns. The return value only reports
     ''' whether the defaults were obtained.
     ''' </summary>
-    Private Function ApplyDefaultSchedule(ByRef task As TaskDetails) As Boolean
+    Private Function ApplyDefaultSchedule(ByRef task As ReportSettings) As Boolean
 
         Dim defaultLoaded As Boolean
 

@@ -342,7 +342,7 @@ Partial Friend Class ReportWizardForm
                     ' Schedule details are loaded only while no schedule entry is selected:
                     ' defaults in Create mode, otherwise the saved task's schedule.
                     If cboScheduleTask.SelectedIndex = -1 Then
-                        _taskDetails = New TaskDetails()
+                        _taskDetails = New ReportSettings()
                         If gTaskSettings.Mode = "Create" Then
                             Call LoadDefaultSchedule(_taskDetails)
                         Else
@@ -357,7 +357,7 @@ Partial Friend Class ReportWizardForm
             Case 6
                 If Me.IsShareReport Then
                     If cboScheduleTask.SelectedIndex = -1 Then
-                        _taskDetails = New TaskDetails()
+                        _taskDetails = New ReportSettings()
                         If gTaskSettings.Mode = "Create" Then
                             Call LoadDefaultSchedule(_taskDetails)
                         Else

@@ -5,7 +5,7 @@ Namespace NtfsSecurityReports
 Partial Friend Class RevokePermissionWizard
     Inherits Form
 
-    Private Function LoadTaskDetails(ByRef taskName As String, ByRef details As TaskDetails) As Boolean
+    Private Function LoadTaskDetails(ByRef taskName As String, ByRef details As ReportSettings) As Boolean
         ' Every late-bound call below runs under Resume Next, so a failing call leaves its field
         ' of details unchanged and execution goes on. The result is True unless details is Nothing
         ' or the scheduler object could not be set up.
