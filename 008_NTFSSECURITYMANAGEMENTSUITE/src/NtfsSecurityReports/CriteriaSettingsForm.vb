@@ -8,7 +8,7 @@ Friend Class CriteriaSettingsForm
     ''' <summary>
     ''' This must be set before the form loads, because every handler reads ReportName from it.
     ''' </summary>
-    Public gReportSettings As ExportOptions2
+    Public gReportSettings As ExportSettings
 
     Private Sub LoadCriteria(ByRef pReportID As String)
         ' To load default criteria values

@@ -250,5 +250,17 @@ Friend Class ExportSettings
     MyBase.New()
     class_initialize_Renamed()
   End Sub
+	' E-mail of the exported report, and the report's criteria texts.
+	Public Property EmailReport As Boolean
+	Public Property EmailFormat As String
+	Public Property SentAddress As String
+	Public Property FromAddress As String
+	Public Property MailSubject As String
+	Public Property MailBody As String
+	Public Property SMTPServer As String
+	Public Property ISZIP As Boolean
+	Public Property DisplayName As String
+	Public Property Criteria1 As String
+	Public Property Criteria2 As String
 End Class
 End Namespace

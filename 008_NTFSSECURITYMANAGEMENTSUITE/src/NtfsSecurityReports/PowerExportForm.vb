@@ -110,8 +110,8 @@ Partial Friend Class PowerExportForm
     ''' Two separate instances, both created with the form, so neither starts as Nothing and they
     ''' begin as independent objects.
     ''' </summary>
-    Private _accountSelectionList As ExportOptions2 = New ExportOptions2()
-    Private _exportState As ExportOptions2 = New ExportOptions2()
+    Private _accountSelectionList As ExportSettings = New ExportSettings()
+    Private _exportState As ExportSettings = New ExportSettings()
 
     ''' <summary>
     ''' Both mail-settings dialogs are built as separate instances when this form is constructed,

@@ -279,8 +279,8 @@ Namespace NtfsSecurityReports
         ''' case-insensitively. Adding a key that is already present throws ArgumentException.
         ''' </summary>
         Private SelectedReportsCollection As Microsoft.VisualBasic.Collection
-        Private PrimaryStep As ExportOptions2
-        Private SecondaryStep As ExportOptions2
+        Private PrimaryStep As ExportSettings
+        Private SecondaryStep As ExportSettings
         ''' <summary>
         ''' The step index fields from here to WizardStepCount all start at 0 until assigned. An
         ''' index that was never set therefore looks the same as one deliberately set to 0.
