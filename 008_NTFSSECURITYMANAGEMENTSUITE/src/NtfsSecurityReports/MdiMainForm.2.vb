@@ -83,7 +83,7 @@ ErrHandler:
             mGlob.CheckEval(False, lvItem.Text, lvItem.SubItems(1).Text)
             ' DisplayModules decides whether a module that fails the check has its tab disabled or
             ' hidden. The same test drives both branches.
-            If ADConnectionManager.DisplayModules = DisplayType.DisableTabs Then
+            If ADConnectionManager.DisplayModules = mGlob.ModulesToDisplay.ShowAll Then
 
                 If gblnEvalExpired Or IsNothing(Trim(gstrLicenseType)) Then
                     wpfAddressCtrl.DisableRibbonTab(lvItem.Text & " v" & lvItem.SubItems(1).Text, True)

@@ -127,20 +127,20 @@ Partial Friend Class MainForm
 		lngCheckRecords = 0
 		
 		' Only 0 and 1 open a connection; any other value opens nothing and returns False.
-		If BackEndDatabase = 0 Then
+		If ADConnectionManager.BackEndDatabase = 0 Then
 			ADOConnection = CreateObject("ADODB.Connection")
 			blnOpenCon = OpenConnection(ADOConnection, GObj_DataHandler.DbName("ViewReport"))
-		ElseIf BackEndDatabase = 1 Then
+		ElseIf ADConnectionManager.BackEndDatabase = 1 Then
 			blnOpenCon = OpenDBConnectionEx(ADOConnection, GObj_DataHandler.SingleSQLDbName("ViewReport"))
 			strTableResName = GObj_DataHandler.GetTableResName("ViewReport")
 		End If
 		
 		If blnOpenCon Then
-			If BackEndDatabase = 0 Then
+			If ADConnectionManager.BackEndDatabase = 0 Then
 				ADORecordset = CreateObject("ADODB.Recordset")
 				strQuery = "Select * from [tblViewReport] Where TaskName like '<Copy Permissions>%' ORDER BY Date"
 				blnOpenRecordset = OpenRecordSet(ADORecordset, strQuery, ADOConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-			ElseIf BackEndDatabase = 1 Then
+			ElseIf ADConnectionManager.BackEndDatabase = 1 Then
 				' The table name gets the resource prefix from GetTableResName before
 				' tblViewReport.
 				strQuery = "Select * from [" & strTableResName & "tblViewReport] Where TaskName like '<Copy Permissions>%' ORDER BY Date"
@@ -159,7 +159,7 @@ Partial Friend Class MainForm
 				End While
 				Return True
 			Else
-				If BackEndDatabase = 0 Then
+				If ADConnectionManager.BackEndDatabase = 0 Then
 					Call CloseRecordset(ADORecordset, True)
 				Else
 					Call CloseRecordsetEx(ADORecordset)
@@ -167,7 +167,7 @@ Partial Friend Class MainForm
 			End If
 		End If
 		
-		If BackEndDatabase = 0 Then
+		If ADConnectionManager.BackEndDatabase = 0 Then
 			Call CloseConnection(ADOConnection)
 		Else
 			Call CloseDBConnectionEx(ADOConnection)
