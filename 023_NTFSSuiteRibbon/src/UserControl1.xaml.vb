@@ -286,8 +286,8 @@ Partial Public Class UserControl1
                     strTabName = tab.Header.ToString
                     If strTabName.Contains(" (License Expired)") Then
                         ' Replace leaves the space that came before the suffix, and Trim removes
-                        ' it. For example, "NTFSManager (License Expired)" becomes "NTFSManager "
-                        ' and then "NTFSManager".
+                        ' it. For example, "NTFS Security Manager v3.1.0 (License Expired)" becomes "NTFS Security Manager v3.1.0 "
+                        ' and then "NTFS Security Manager v3.1.0".
                         strTabName = strTabName.Replace("(License Expired)", "")
                         tab.Header = strTabName.Trim
                     End If
