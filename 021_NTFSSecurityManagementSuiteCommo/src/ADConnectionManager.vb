@@ -190,7 +190,7 @@ Partial Public Class ADConnectionManager
 
     Public Shared Property BackEndDatabase() As Integer
         Get
-            ' Compared with mGlob.DatabaseInUse values to choose between the Access list file and
+            ' Compared with mGlob.backendDatabase values to choose between the Access list file and
             ' SQL Server; any other value opens no connection in the methods below.
             Return IntBackEndDatabase
 
@@ -590,8 +590,9 @@ Partial Public Class ADConnectionManager
     End Sub
     Public Shared Sub ShowStatusEnumerationCombo(ByVal strDCName As String, ByVal id As String, ByVal stUserName As String, ByVal stPassword As String, ByVal blLocalBinding As Boolean, ByRef cboRefenceCombo As ComboBox, ByRef strANodeDomain As String, ByRef blABWithSelectedPicture As Boolean, ByRef stAStr_SelPict As String, Optional ByRef stAStr_DomainName As String = "", Optional ByRef blABWithRoot As Boolean = True)
         ' Same as ShowStatusEnumeration but targets a combo box and a domain name instead of a
-        ' tree node; strDCName is not used here.
+        ' tree node, enumerating through the given domain controller.
         Try
+            StrEnumerationTarget = strDCName
             CommonEventid = id
             UserName = stUserName
             Password = stPassword
