@@ -18,7 +18,7 @@ Partial Public Class PermissionManager
     Private Accesstype As AccessControlType
     Private iflags As InheritanceFlags
     Private pflags As PropagationFlags
-    Private rights As FileSystemRights
+    Private selectedRights As FileSystemRights
     Private FolderName As String
     Private FolderSID As String
     Private FolderExistingAccount As String
@@ -29,7 +29,7 @@ Partial Public Class PermissionManager
 
         Dim strCurrentFolderName, strCurrentPermission As String
         FolderSID = Nothing
-        rights = 0
+        selectedRights = 0
         Accesstype = AccessControlType.Allow
         iflags = System.Security.AccessControl.InheritanceFlags.None
         pflags = System.Security.AccessControl.PropagationFlags.None
@@ -86,7 +86,7 @@ Partial Public Class PermissionManager
                         strCurrentPermission = Microsoft.VisualBasic.Trim$(CopyPermission.Items(ACENos).SubItems(2).Text)
                         ' CollectPermissionsforCopy adds into this field, so it is reset for each
                         ' entry; otherwise one account's rights would carry into the next.
-                        rights = 0
+                        selectedRights = 0
                         ApplyPermissions.Clear()
                         ' The first entry gets a leading space here, and the rest keep the space
                         ' that follows each comma. So "Read, Write" gives " Read" and " Write",
@@ -105,7 +105,7 @@ Partial Public Class PermissionManager
                         ' a non-SID string in the SID column throws as well. Either exception ends
                         ' the loop in the Catch below, so SetPrivilege is not reached and none of
                         ' this path's entries are applied.
-                        Dim subRule As New FileSystemAccessRule(New SecurityIdentifier(FolderExistingAccount), rights, iflags, pflags, Accesstype)
+                        Dim subRule As New FileSystemAccessRule(New SecurityIdentifier(FolderExistingAccount), selectedRights, iflags, pflags, Accesstype)
                         DirSecurity.AddAccessRule(subRule)
                     Else
                         ' An entry with an empty SID cell is skipped and logged, and the remaining
@@ -138,7 +138,7 @@ Partial Public Class PermissionManager
         ApplyPermissions.Clear()
         Dim strCurrentFolderName, strCurrentPermission As String
         FolderSID = Nothing
-        rights = 0
+        selectedRights = 0
         Accesstype = AccessControlType.Allow
 
         Try
@@ -165,7 +165,7 @@ Partial Public Class PermissionManager
                         ' Unlike the directory methods, this text is not trimmed, so it must not
                         ' begin with a space or its first name will not match.
                         strCurrentPermission = CopyPermission.Items(ACENos).SubItems(2).Text
-                        rights = 0
+                        selectedRights = 0
                         ApplyPermissions.Clear()
                         Dim strarrForfolder() As String = strCurrentPermission.Split(",")
                         strCurrentFolderName = " " & strarrForfolder(0)
@@ -178,7 +178,7 @@ Partial Public Class PermissionManager
                         CollectPermissionsforCopy()
                         ' Files take no inheritance, so the flags here are always None whatever
                         ' FlagsList holds.
-                        Dim subRule As New FileSystemAccessRule(New SecurityIdentifier(FolderExistingAccount), rights, InheritanceFlags.None, PropagationFlags.None, Accesstype)
+                        Dim subRule As New FileSystemAccessRule(New SecurityIdentifier(FolderExistingAccount), selectedRights, InheritanceFlags.None, PropagationFlags.None, Accesstype)
                         FileSecurity.AddAccessRule(subRule)
                     Else
                         IsErrorFreeStatus = False
@@ -245,7 +245,7 @@ Partial Public Class PermissionManager
         Try
             ApplyPermissions.Clear()
             FolderSID = Nothing
-            rights = 0
+            selectedRights = 0
             Accesstype = AccessControlType.Allow
             iflags = System.Security.AccessControl.InheritanceFlags.None
             pflags = System.Security.AccessControl.PropagationFlags.None
@@ -280,7 +280,7 @@ Partial Public Class PermissionManager
 
                         CollectAccessControl(CopyPermission.Items(ACENos).SubItems(1).Text)
                         strCurrentPermission = CopyPermission.Items(ACENos).SubItems(2).Text
-                        rights = 0
+                        selectedRights = 0
                         ApplyPermissions.Clear()
                         Dim strarrForfolder() As String = strCurrentPermission.Split(",")
                         strCurrentFolderName = " " & strarrForfolder(0)
@@ -290,7 +290,7 @@ Partial Public Class PermissionManager
                             ApplyPermissions.Add(strarrForfolder(PermNo))
                         Next
                         CollectPermissionsforCopy()
-                        Dim subRule As New FileSystemAccessRule(New SecurityIdentifier(FolderExistingAccount), rights, iflags, pflags, Accesstype)
+                        Dim subRule As New FileSystemAccessRule(New SecurityIdentifier(FolderExistingAccount), selectedRights, iflags, pflags, Accesstype)
                         DirSecurity.AddAccessRule(subRule)
                     Else
                         IsErrorFreeStatus = False
@@ -322,63 +322,63 @@ Partial Public Class PermissionManager
     ''' </summary>
     Public Function checkpermission(ByVal right As String) As System.Security.AccessControl.FileSystemRights
         If right = " FullControl" Then
-            rights = rights + 2032127
+            selectedRights = selectedRights + 2032127
         End If
         If right = " Modify" Then
-            rights = rights + 197055
+            selectedRights = selectedRights + 197055
         End If
         If right = " ReadAndExecute" Then
-            rights = rights + 131241
+            selectedRights = selectedRights + 131241
         End If
         If right = " Read" Then
-            rights = rights + 131209
+            selectedRights = selectedRights + 131209
         End If
         If right = " Write" Then
-            rights = rights + 278
+            selectedRights = selectedRights + 278
         End If
         If right = " TakeOwnership" Then
-            rights = rights + 524288
+            selectedRights = selectedRights + 524288
         End If
         If right = " ChangePermissions" Then
-            rights = rights + 262144
+            selectedRights = selectedRights + 262144
         End If
         If right = " ReadPermissions" Then
-            rights = rights + 131072
+            selectedRights = selectedRights + 131072
         End If
         If right = " Delete" Then
-            rights = rights + 65536
+            selectedRights = selectedRights + 65536
         End If
 
         If right = " DeleteSubdirectoriesAndFiles" Then
-            rights = rights + 64
+            selectedRights = selectedRights + 64
         End If
         If right = " WriteAttributes" Then
-            rights = rights + 256
+            selectedRights = selectedRights + 256
         End If
         If right = " WriteExtendedAttributes" Then
-            rights = rights + 16
+            selectedRights = selectedRights + 16
         End If
         If right = " ReadAttributes" Then
-            rights = rights + 128
+            selectedRights = selectedRights + 128
         End If
         If right = " ReadExtendedAttributes" Then
-            rights = rights + 8
+            selectedRights = selectedRights + 8
         End If
         If right = " ExecuteFile" Then
-            rights = rights + 32
+            selectedRights = selectedRights + 32
         End If
         If right = " ReadData" Then
-            rights = rights + 1
+            selectedRights = selectedRights + 1
         End If
         If right = " CreateFiles" Then
-            rights = rights + 2
+            selectedRights = selectedRights + 2
         End If
         If right = " AppendData" Then
-            rights = rights + 4
+            selectedRights = selectedRights + 4
         End If
 
 
-        Return rights
+        Return selectedRights
 
     End Function
 
@@ -439,73 +439,73 @@ Partial Public Class PermissionManager
     Public Function CollectPermissionsforCopy() As System.Security.AccessControl.FileSystemRights
 
         If ApplyPermissions.Contains(" FullControl") Then
-            rights = rights + 2032127
+            selectedRights = selectedRights + 2032127
         End If
         If ApplyPermissions.Contains(" Modify") Then
-            rights = rights + 197055
+            selectedRights = selectedRights + 197055
         End If
         If ApplyPermissions.Contains(" ReadAndExecute") Then
-            rights = rights + 131241
+            selectedRights = selectedRights + 131241
         End If
         ' The extra 1048576 is added when Read is listed without Write, or when Write is listed
         ' without Read or ReadAndExecute. The two conditions exclude each other, so it is never
         ' added twice. " Read" alone gives 131209 + 1048576 = 1179785.
         If ApplyPermissions.Contains(" Read") Then
             If ApplyPermissions.Contains(" Write") Then
-                rights = rights + 131209
+                selectedRights = selectedRights + 131209
             Else
-                rights = rights + 131209
-                rights = rights + 1048576
+                selectedRights = selectedRights + 131209
+                selectedRights = selectedRights + 1048576
             End If
         End If
         If ApplyPermissions.Contains(" Write") Then
             If ApplyPermissions.Contains(" ReadAndExecute") Or ApplyPermissions.Contains(" Read") Then
-                rights = rights + 278
+                selectedRights = selectedRights + 278
             Else
-                rights = rights + 278
-                rights = rights + 1048576
+                selectedRights = selectedRights + 278
+                selectedRights = selectedRights + 1048576
             End If
         End If
         If ApplyPermissions.Contains(" ExecuteFile") Then
-            rights = rights + 32
+            selectedRights = selectedRights + 32
         End If
         If ApplyPermissions.Contains(" ReadData") Then
-            rights = rights + 1
+            selectedRights = selectedRights + 1
         End If
         If ApplyPermissions.Contains(" ReadAttributes") Then
-            rights = rights + 128
+            selectedRights = selectedRights + 128
         End If
         If ApplyPermissions.Contains(" ReadExtendedAttributes") Then
-            rights = rights + 8
+            selectedRights = selectedRights + 8
         End If
         If ApplyPermissions.Contains(" CreateFiles") Then
-            rights = rights + 2
+            selectedRights = selectedRights + 2
         End If
         If ApplyPermissions.Contains(" AppendData") Then
-            rights = rights + 4
+            selectedRights = selectedRights + 4
         End If
         If ApplyPermissions.Contains(" WriteAttributes") Then
-            rights = rights + 256
+            selectedRights = selectedRights + 256
         End If
         If ApplyPermissions.Contains(" WriteExtendedAttributes") Then
-            rights = rights + 16
+            selectedRights = selectedRights + 16
         End If
         If ApplyPermissions.Contains(" DeleteSubdirectoriesAndFiles") Then
-            rights = rights + 64
+            selectedRights = selectedRights + 64
         End If
         If ApplyPermissions.Contains(" Delete") Then
-            rights = rights + 65536
+            selectedRights = selectedRights + 65536
         End If
         If ApplyPermissions.Contains(" ReadPermissions") Then
-            rights = rights + 131072
+            selectedRights = selectedRights + 131072
         End If
         If ApplyPermissions.Contains(" ChangePermissions") Then
-            rights = rights + 262144
+            selectedRights = selectedRights + 262144
         End If
         If ApplyPermissions.Contains(" TakeOwnership") Then
-            rights = rights + 524288
+            selectedRights = selectedRights + 524288
         End If
-        Return rights
+        Return selectedRights
     End Function
 
     ''' <summary>

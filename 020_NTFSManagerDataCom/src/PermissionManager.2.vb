@@ -23,7 +23,7 @@ Partial Public Class PermissionManager
     Private pfsrItem As System.Security.AccessControl.FileSystemAccessRule
     Private controlType As System.Security.AccessControl.AccessControlType
     Private inheritanceFlag As System.Security.AccessControl.InheritanceFlags
-    Private propagationFlag As System.Security.AccessControl.PropagationFlags
+    Private selectedPropagationFlag As System.Security.AccessControl.PropagationFlags
     Private fileSystemRight As System.Security.AccessControl.FileSystemRights
     Private accountNameString As String
     Private SID_value As String
@@ -512,7 +512,7 @@ Partial Public Class PermissionManager
             ' gets a rule of the same shape.
             controlType = GetselectedAccessControlType()
             inheritanceFlag = GetselectedInheritenceflag()
-            propagationFlag = GetselectedPropagationflag()
+            selectedPropagationFlag = GetselectedPropagationflag()
             fileSystemRight = CollectSelectedPermission()
             For Each accountName As String In SelectedAccounts
 
@@ -543,7 +543,7 @@ Partial Public Class PermissionManager
                     End If
                     ' The rule is built from the resolved SID and uses the rights and flags read
                     ' before the loop.
-                    UserDirrule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(SID_value), fileSystemRight, inheritanceFlag, propagationFlag, controlType)
+                    UserDirrule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(SID_value), fileSystemRight, inheritanceFlag, selectedPropagationFlag, controlType)
                     pdsnFile.AddAccessRule(UserDirrule)
 
                 Else

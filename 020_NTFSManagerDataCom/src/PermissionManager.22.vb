@@ -9,7 +9,7 @@ Partial Public Class PermissionManager
     ''' result of CheckTrustRelationship, True when a name cannot be resolved, and False on any
     ''' error.
     ''' </summary>
-    Private Function CheckUserandShareDomainName(ByVal PathName As String, ByVal UserName As String) As Boolean
+    Private Function CheckTrustedDomain(ByVal PathName As String, ByVal UserName As String) As Boolean
         Dim SharDomainName As String = String.Empty
         Dim ComputerName As String = String.Empty
         Dim IPAddress As String = String.Empty
@@ -54,7 +54,7 @@ Partial Public Class PermissionManager
             End If
 
         Catch ex As Exception
-            mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "CheckUserandShareDomainName")
+            mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "CheckTrustedDomain")
             Return False
         Finally
             SharDomainName = Nothing

@@ -1,11 +1,10 @@
 Imports NTFSManagerDataCom
-Namespace Global.kAgUb
-Friend Class ProgressDialog
-    Private Const CallBackProcName As String = "PrepareReport"
+Public Class StatusDialogManager
+    Private CallBackProcName As String = "PrepareReport"
 
     Public Event onReportCollectionCanceled()
 
-    Private Shadows WithEvents objProgressDlg As frmProgM
+    Private Shadows WithEvents objProgressDlg As frmStatusDialogManager
 
     Private mRunning As Boolean
     Private mblnCancelRequested As Boolean
@@ -22,7 +21,7 @@ Friend Class ProgressDialog
         If Not objProgressDlg Is Nothing Then
             If mRunning Then
                 mblnShowProgressBar = blnShow
-                objProgressDlg.sc.Visible = blnShow
+                objProgressDlg.pbrProgress.Visible = blnShow
             End If
         End If
     End Sub
@@ -32,9 +31,9 @@ Friend Class ProgressDialog
         If lngValue > 0 Then
             If Not objProgressDlg Is Nothing Then
                 If mRunning Then
-                    objProgressDlg.sc.Minimum = 0
-                    objProgressDlg.sc.Maximum = lngValue
-                    objProgressDlg.sc.Value = 0
+                    objProgressDlg.pbrProgress.Minimum = 0
+                    objProgressDlg.pbrProgress.Maximum = lngValue
+                    objProgressDlg.pbrProgress.Value = 0
                 End If
             End If
         End If
@@ -57,7 +56,7 @@ ExitRoutine:
                 If mRunning Then
                     lngPercentCompleted = (lngCompleted * 100 / lngTotal)
 
-                    objProgressDlg.sc.Value = lngCompleted
+                    objProgressDlg.pbrProgress.Value = lngCompleted
 
                     If mlngPreviousPercentageCompleted <> lngPercentCompleted Then
                         mlngPreviousPercentageCompleted = lngPercentCompleted
@@ -67,8 +66,8 @@ ExitRoutine:
                     End If
                     Dim strText As String
                     strText = "Finished " & CStr(lngCompleted) & " of " & CStr(lngTotal)
-                    objProgressDlg.sa.Text = strText
-                    objProgressDlg.sa.Refresh()
+                    objProgressDlg.lblCurrentProcessDescription.Text = strText
+                    objProgressDlg.lblCurrentProcessDescription.Refresh()
                 End If
             End If
         End If
@@ -107,7 +106,7 @@ ExitRoutine:
             ProgressDialog = objProgressDlg
         End Get
         Set(ByVal Value As Object)
-            objProgressDlg = CType(Value, frmProgM)
+            objProgressDlg = CType(Value, frmStatusDialogManager)
         End Set
     End Property
 
@@ -138,10 +137,13 @@ ExitRoutine:
         End Set
     End Property
 
-    Public ReadOnly Property CallBackProcedureName() As String
+    Public Property CallBackProcedureName() As String
         Get
             CallBackProcedureName = CallBackProcName
         End Get
+        Set(ByVal Value As String)
+            CallBackProcName = Value
+        End Set
     End Property
 
     Private Sub Initialize()
@@ -165,8 +167,8 @@ ExitRoutine:
     Public Sub SetReportDescription(ByVal strDescription As String)
         If Not objProgressDlg Is Nothing Then
             If mRunning Then
-                objProgressDlg.sb.Text = strDescription
-                objProgressDlg.sb.Refresh()
+                objProgressDlg.lblOverallProcessDescription.Text = strDescription
+                objProgressDlg.lblOverallProcessDescription.Refresh()
             End If
         End If
     End Sub
@@ -174,8 +176,8 @@ ExitRoutine:
     Public Sub SetReportItemDescription(ByVal strDescription As String)
         If Not objProgressDlg Is Nothing Then
             If mRunning Then
-                objProgressDlg.sa.Text = strDescription
-                objProgressDlg.sa.Refresh()
+                objProgressDlg.lblCurrentProcessDescription.Text = strDescription
+                objProgressDlg.lblCurrentProcessDescription.Refresh()
             End If
         End If
     End Sub
@@ -183,7 +185,7 @@ ExitRoutine:
         If Not objProgressDlg Is Nothing Then
             If mRunning Then
                 blnCancelButtonEnabled = blnEnable
-                objProgressDlg.WUBKx.Enabled = blnEnable
+                objProgressDlg.cmdCancel.Enabled = blnEnable
             End If
         End If
     End Sub
@@ -192,7 +194,7 @@ ExitRoutine:
         If Not objProgressDlg Is Nothing Then
             If mRunning Then
                 blnCancelButtonVisible = blnShow
-                objProgressDlg.WUBKx.Visible = blnShow
+                objProgressDlg.cmdCancel.Visible = blnShow
             End If
         End If
     End Sub
@@ -202,7 +204,7 @@ ExitRoutine:
         objTextBox = Nothing
         If Not objProgressDlg Is Nothing Then
             If mRunning Then
-                objTextBox = objProgressDlg.sd
+                objTextBox = objProgressDlg.txtOverallProcessDescription
             End If
         End If
         GetReportNameIndicatorTextControl = objTextBox
@@ -217,6 +219,17 @@ ExitRoutine:
             End If
         End If
         GetReportItemIndicatorTextControl = objTextBox
+    End Function
+
+    Public Function GetReportTasknameTextControl() As System.Windows.Forms.RichTextBox
+        Dim objTextBox As System.Windows.Forms.RichTextBox
+        objTextBox = Nothing
+        If Not objProgressDlg Is Nothing Then
+            If mRunning Then
+                objTextBox = objProgressDlg.txtCurrentTaskname
+            End If
+        End If
+        GetReportTasknameTextControl = objTextBox
     End Function
 
     Public Function GetCancelDialogHWND() As Integer
@@ -235,7 +248,7 @@ ExitRoutine:
         hWndResult = 0
         If Not objProgressDlg Is Nothing Then
             If mRunning Then
-                hWndResult = objProgressDlg.WUBKx.Handle.ToInt32
+                hWndResult = objProgressDlg.cmdCancel.Handle.ToInt32
             End If
         End If
         GetCancelButtonHWND = hWndResult
@@ -246,7 +259,7 @@ ExitRoutine:
         hWndResult = 0
         If Not objProgressDlg Is Nothing Then
             If mRunning Then
-                hWndResult = objProgressDlg.sd.Handle.ToInt32
+                hWndResult = objProgressDlg.txtOverallProcessDescription.Handle.ToInt32
             End If
         End If
         GetReportNameIndicatorHWND = hWndResult
@@ -263,4 +276,3 @@ ExitRoutine:
         GetReportItemIndicatorHWND = hWndResult
     End Function
 End Class
-End Namespace
