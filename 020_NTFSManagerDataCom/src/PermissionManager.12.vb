@@ -257,7 +257,7 @@ Partial Public Class PermissionManager
             End If
         Finally
             If (IntPtr.Zero <> bufPtr) Then
-                lx(bufPtr)
+                NetApiBufferFree(bufPtr)
             End If
 
         End Try
@@ -537,8 +537,8 @@ ErrorHandler:
                 ' An account whose SID cannot be resolved is reported and skipped, while the
                 ' remaining accounts are still added.
                 If cRFmT <> String.Empty Then ' Checking whether the sid value is aquired for the account
-                    If NA1eq(SharedFolder, ku) = False Then ' Checking whether the domains around the share path and the user account is equivalent
-                        If qd(SharedFolder, ku) = False Then 'Checking whether a trust relationship exists between the domains
+                    If CheckUserandShareDomainName(SharedFolder, ku) = False Then ' Checking whether the domains around the share path and the user account is equivalent
+                        If CheckTrustedDomain(SharedFolder, ku) = False Then 'Checking whether a trust relationship exists between the domains
                             ' A domain mismatch without trust is only a warning.
                             ' IsErrorFreeStatus is left unchanged and the rule is still added.
                             ErrorDescription.Add("The domains for the share path """ & SharedFolder & """ and the user name """ & ku & """ are different. The account will be displayed as SID only if the appropriate trust relationship does not exist between the domains. ") 'Consolidating the error massage
@@ -558,7 +558,7 @@ ErrorHandler:
                     WriteToLog(Err.Number, CStr("Unable to add the account " & """" & ku & """" & " to the directory " & """" & SharedFolder & """" & " permission list."), "DataCom-Permission Manager", "AddSelectedModifierAccountsforDir")
                 End If
             Next
-            mc(nffyr, fpE) 'Calling mc() to set the permission
+            setDirectoryController(nffyr, fpE) 'Calling setDirectoryController() to set the permission
             If IslocalDrive Then 'Checking the selected path is LOCAL or NETWORK, if it is a local then skip the share based security settings
             Else
                 'Checking whether their is any permission change for the share permission while modifying the permission of the folder

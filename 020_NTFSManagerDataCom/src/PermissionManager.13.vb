@@ -51,8 +51,8 @@ Partial Public Class PermissionManager
                     ' These checks only decide whether a domain warning is recorded. The rule is
                     ' added in every case where the SID is not empty, and the warning leaves
                     ' IsErrorFreeStatus unchanged.
-                    If FilePath(SharedFolder, selectedModifierAVname) Then
-                    ElseIf IsComparisonTrue(SharedFolder, selectedModifierAVname) Then
+                    If CheckUserandShareDomainName(SharedFolder, selectedModifierAVname) Then
+                    ElseIf CheckTrustedDomain(SharedFolder, selectedModifierAVname) Then
                     Else
                         ErrorDescription.Add("The domains for the share path """ & SharedFolder & """ and the user name """ & selectedModifierAVname & """ are different. The account will be displayed as SID only if the appropriate trust relationship does not exist between the domains. ")
                         WriteToLog(Err.Number, "The domains for the share path """ & SharedFolder & """ and the user name """ & selectedModifierAVname & """ are different. The account will be displayed as SID only if the appropriate trust relationship does not exist between the domains. ", "DataCom-Permission Manager", "AddSelectedModifierAccountsforFile")
@@ -73,7 +73,7 @@ Partial Public Class PermissionManager
             Next
             ' The file is written once, after the loop. An exception inside the loop, such as a
             ' malformed SID value, skips this call, so none of the accounts are added.
-            ApplyFileSecurity(objfilesecurity, objFileInfo)
+            setFilecontroller(objfilesecurity, objFileInfo)
             ' Inheritance is reapplied only on non-local paths, and only after the new rules are
             ' written.
             If Not IslocalDrive Then

@@ -234,7 +234,7 @@ Partial Public Class PermissionManager
             ' The recovery step runs only for paths that are not on a local drive, and it runs
             ' even when the loop wrote nothing.
             If IslocalDrive = False Then
-                recoverOrignalPermissionForShare(fullfolderpath, IspermissionProtected)
+                CheckandAllowInheritance(fullfolderpath, IspermissionProtected)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -270,7 +270,7 @@ Partial Public Class PermissionManager
                 flinfo.SetAccessControl(flsecurity)
             Next
             If IslocalDrive = False Then
-                recoverOrignalPermissionForShare(fullfilepath, IspermissionProtected)
+                CheckandAllowInheritance(fullfilepath, IspermissionProtected)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -326,7 +326,7 @@ Partial Public Class PermissionManager
                 drinfo.SetAccessControl(DirSd)
             Next
             If IslocalDrive = False Then
-                recoverOrignalPermissionForShare(fullfolderpath, IspermissionProtected)
+                CheckandAllowInheritance(fullfolderpath, IspermissionProtected)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -359,7 +359,7 @@ Partial Public Class PermissionManager
                 flinfo.SetAccessControl(flsecurity)
             Next
             If IslocalDrive = False Then
-                recoverOrignalPermissionForShare(fullfilepath, IspermissionProtected)
+                CheckandAllowInheritance(fullfilepath, IspermissionProtected)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False

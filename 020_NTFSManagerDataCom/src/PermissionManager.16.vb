@@ -56,7 +56,7 @@ Partial Public Class PermissionManager
                                 m_IsContainer = True
                             End If
                             m_User_Group_SID = SelectedAccountSid.ToString
-                            m_AccessControlRules = New FileSystemAccessRule(New SecurityIdentifier(m_User_Group_SID), mGlob.shareEnum.Shares(iIndex).Permissions, mGlob.shareEnum.Shares(iIndex).inheritanceflag, mGlob.shareEnum.Shares(iIndex).Propagationflag, Security.AccessControl.AccessControlType.Allow)
+                            m_AccessControlRules = New FileSystemAccessRule(New SecurityIdentifier(m_User_Group_SID), mGlob.shareEnum.Shares(iIndex).Permissions, mGlob.shareEnum.Shares(iIndex).inheritanceflag, mGlob.shareEnum.Shares(iIndex).Propagationflag, System.Security.AccessControl.AccessControlType.Allow)
                             ' AddAccessRule keeps the account's existing rules, so each selected
                             ' entry adds to what is there rather than replacing it as the basic
                             ' updates do.
@@ -104,7 +104,7 @@ Partial Public Class PermissionManager
                         ' already been read at this point, but nothing is written for them.
                         If Not (mGlob.shareEnum.Shares(iIndex).Permissions = &H10000000 Or mGlob.shareEnum.Shares(iIndex).Permissions = &HE0010000 Or mGlob.shareEnum.Shares(iIndex).Permissions = &HA0000000) Then
                             m_User_Group_SID = SelectedAccountSid.ToString
-                            m_AccessControlRules = New FileSystemAccessRule(New SecurityIdentifier(m_User_Group_SID), mGlob.shareEnum.Shares(iIndex).Permissions, mGlob.shareEnum.Shares(iIndex).inheritanceflag, mGlob.shareEnum.Shares(iIndex).Propagationflag, Security.AccessControl.AccessControlType.Deny)
+                            m_AccessControlRules = New FileSystemAccessRule(New SecurityIdentifier(m_User_Group_SID), mGlob.shareEnum.Shares(iIndex).Permissions, mGlob.shareEnum.Shares(iIndex).inheritanceflag, mGlob.shareEnum.Shares(iIndex).Propagationflag, System.Security.AccessControl.AccessControlType.Deny)
                             m_fileAccessControlList.AddAccessRule(m_AccessControlRules)
                             m_fileinfo.SetAccessControl(m_fileAccessControlList)
                             If IslocalDrive = False Then
@@ -136,7 +136,7 @@ Partial Public Class PermissionManager
             m_User_Group_SID = SelectedAccountSid.ToString
             ' ContainerInherit with ObjectInherit and no propagation flags makes the rule apply to
             ' the folder itself, its subfolders and its files.
-            Dim m_AccessControlRules As FileSystemAccessRule = New FileSystemAccessRule(New SecurityIdentifier(m_User_Group_SID), Allowpermissions, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.None, Security.AccessControl.AccessControlType.Allow)
+            Dim m_AccessControlRules As FileSystemAccessRule = New FileSystemAccessRule(New SecurityIdentifier(m_User_Group_SID), Allowpermissions, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow)
             ' Set removes every allow rule this account already has on the folder and leaves only
             ' this one, so the basic allow rights replace earlier allow rights instead of adding
             ' to them. Deny rules are left alone.
@@ -165,7 +165,7 @@ Partial Public Class PermissionManager
             End If
             SetStausTextnew(SharepathwithSelectedfile, SelectedAccountname, "Updating allow permissions for the selected account...", "")
             m_User_Group_SID = SelectedAccountSid.ToString
-            Dim m_AccessControlRules As FileSystemAccessRule = New FileSystemAccessRule(New SecurityIdentifier(m_User_Group_SID), Allowpermissions, InheritanceFlags.None, PropagationFlags.None, Security.AccessControl.AccessControlType.Allow)
+            Dim m_AccessControlRules As FileSystemAccessRule = New FileSystemAccessRule(New SecurityIdentifier(m_User_Group_SID), Allowpermissions, InheritanceFlags.None, PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow)
             ' Set replaces all allow rules of this account on the file. Files have no children, so
             ' the rule carries no inheritance flags.
             m_fileAccessControlList.ModifyAccessRule(AccessControlModification.Set, m_AccessControlRules, True)
@@ -192,7 +192,7 @@ Partial Public Class PermissionManager
             End If
             SetStausTextnew(SharepathwithSelecteddirectory, SelectedAccountname, "Updating deny permissions for the selected account...", "")
             m_User_Group_SID = SelectedAccountSid.ToString
-            Dim m_AccessControlRules As FileSystemAccessRule = New FileSystemAccessRule(New SecurityIdentifier(m_User_Group_SID), Denypermissions, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.None, Security.AccessControl.AccessControlType.Deny)
+            Dim m_AccessControlRules As FileSystemAccessRule = New FileSystemAccessRule(New SecurityIdentifier(m_User_Group_SID), Denypermissions, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny)
             ' As in the allow case, Set replaces every deny rule of this account on the folder and
             ' keeps its allow rules.
             m_Directorysecutity.ModifyAccessRule(AccessControlModification.Set, m_AccessControlRules, True)
@@ -221,7 +221,7 @@ Partial Public Class PermissionManager
             End If
             SetStausTextnew(SharepathwithSelectedfile, SelectedAccountname, "Updating deny permissions for the selected account...", "")
             m_User_Group_SID = SelectedAccountSid.ToString
-            m_AccessControlRules = New FileSystemAccessRule(New SecurityIdentifier(m_User_Group_SID), Denypermissions, InheritanceFlags.None, PropagationFlags.None, Security.AccessControl.AccessControlType.Deny)
+            m_AccessControlRules = New FileSystemAccessRule(New SecurityIdentifier(m_User_Group_SID), Denypermissions, InheritanceFlags.None, PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny)
             ' Set replaces every deny rule of this account on the file and keeps its allow rules.
             m_fileAccessControlList.ModifyAccessRule(AccessControlModification.Set, m_AccessControlRules, True)
             m_fileinfo.SetAccessControl(m_fileAccessControlList)

@@ -72,8 +72,8 @@ Partial Public Class PermissionManager
                         ' A domain mismatch is only a warning: IsErrorFreeStatus is left unchanged
                         ' and the rule is still added below.
                         If CheckTrust = True Then
-                            If IsAccountNameandSIDMatch(pathdir, CopyPermission.Items(ACENos).Text) = False Then
-                                If IsDomainSame(pathdir, CopyPermission.Items(ACENos).Text) = False Then
+                            If CheckUserandShareDomainName(pathdir, CopyPermission.Items(ACENos).Text) = False Then
+                                If CheckTrustedDomain(pathdir, CopyPermission.Items(ACENos).Text) = False Then
                                     ErrorDescription.Add("The domains for the share path """ & pathdir & """ and the user name """ & CopyPermission.Items(ACENos).Text & """ are different. The account will be displayed as SID only if the appropriate trust relationship does not exist between the domains. ")
                                     Dim ErrorCodeRes As Integer = Err.Number
                                     WriteToLog(ErrorCodeRes, "The domains for the share path """ & pathdir & """ and the user name """ & CopyPermission.Items(ACENos).Text & """ are different. The account will be displayed as SID only if the appropriate trust relationship does not exist between the domains. ", "DataCom-Permission Manager", "AddnewPermissiontoDirectory")
@@ -118,7 +118,7 @@ Partial Public Class PermissionManager
 
                 End If
             Next
-            SetPrivilege(DirSecurity, DirecInfo)
+            setDirectoryController(DirSecurity, DirecInfo)
             ApplyPropertiesModification(pathdir, trusted)
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -151,8 +151,8 @@ Partial Public Class PermissionManager
                     FolderExistingAccount = SID.Items(ACENos).Text
                     If FolderExistingAccount <> String.Empty Then
                         If checktrust = True Then
-                            If IsAccountNameandSIDMatch(strpath, CopyPermission.Items(ACENos).Text) = False Then
-                                If IsDomainSame(strpath, CopyPermission.Items(ACENos).Text) = False Then
+                            If CheckUserandShareDomainName(strpath, CopyPermission.Items(ACENos).Text) = False Then
+                                If CheckTrustedDomain(strpath, CopyPermission.Items(ACENos).Text) = False Then
                                     ErrorDescription.Add("The domains for the share path """ & strpath & """ and the user name """ & CopyPermission.Items(ACENos).Text & """ are different. The account will be displayed as SID only if the appropriate trust relationship does not exist between the domains. ")
                                     Dim ErrorCodeRes As Integer = Err.Number
                                     WriteToLog(ErrorCodeRes, "The domains for the share path """ & strpath & """ and the user name """ & CopyPermission.Items(ACENos).Text & """ are different. The account will be displayed as SID only if the appropriate trust relationship does not exist between the domains. ", "DataCom-Permission Manager", "AddnewPermissiontoFile")
@@ -190,7 +190,7 @@ Partial Public Class PermissionManager
 
                 End If
             Next
-            SetPrivilege(FileSecurity, DirecInfo)
+            setFilecontroller(FileSecurity, DirecInfo)
         Catch ex As Exception
             IsErrorFreeStatus = False
             ErrorDescription.Add(Err.Description)
@@ -302,7 +302,7 @@ Partial Public Class PermissionManager
 
                 End If
             Next
-            SetPrivilege(DirSecurity, DirecInfo)
+            setDirectoryController(DirSecurity, DirecInfo)
             ApplyPropertiesModification(strpath, trusted)
         Catch ex As Exception
             IsErrorFreeStatus = False

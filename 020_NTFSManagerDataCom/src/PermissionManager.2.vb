@@ -413,7 +413,7 @@ Partial Public Class PermissionManager
             ' isItemInherited is True only when at least one explicit rule was removed. With none
             ' removed, the ACL is written back unchanged and inheritance is not touched.
             If isItemInherited = True Then
-                ReenableInheritance(dirPath, continueInheritanceParent)
+                CheckandAllowInheritance(dirPath, continueInheritanceParent)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -479,7 +479,7 @@ Partial Public Class PermissionManager
             Next
             setFilecontroller(pdsnNew, fi)
             If isItemInherited = True Then
-                ReenableInheritance(FilePath, continueInheritanceParent)
+                CheckandAllowInheritance(FilePath, continueInheritanceParent)
             End If
 
         Catch ex As Exception
@@ -531,8 +531,8 @@ Partial Public Class PermissionManager
                     ' A failed trust check only records a message. The rule is still added and
                     ' IsErrorFreeStatus is not changed.
                     If CheckTrust Then
-                        If Not CompareDomainName(pathdir, accountNameString) Then '-- CHECK FOR TRUST RELATIONSHIP AVAILABLE FOR USERS AND PATH DOMAIN
-                            If Not ValidateTrustrelationShip(pathdir, accountNameString) Then
+                        If Not CheckUserandShareDomainName(pathdir, accountNameString) Then '-- CHECK FOR TRUST RELATIONSHIP AVAILABLE FOR USERS AND PATH DOMAIN
+                            If Not CheckTrustedDomain(pathdir, accountNameString) Then
                                 ErrorDescription.Add("The domains for the share path """ & pathdir & """ and the user name """ & accountNameString & """ are different. The account will be displayed as SID only if the appropriate trust relationship does not exist between the domains. ")
                                 WriteToLog(Err.Number, "The domains for the share path """ & pathdir & """ and the user name """ & accountNameString & """ are different. The account will be displayed as SID only if the appropriate trust relationship does not exist between the domains. ", "DataCom-Permission Manager", "ApplynewPermissiontoDirectory")
                             End If
@@ -563,7 +563,7 @@ Partial Public Class PermissionManager
             WriteToLog(Err.Number, "AddpermissiontoDir - Started", "DataCom-Permission Manager", "ApplynewPermissiontoDirectory")
             ' This passes the protection state captured before any rule was added, not the state
             ' after the write.
-            ReenableInheritance(pathdir, continueInheritanceParent)
+            CheckandAllowInheritance(pathdir, continueInheritanceParent)
 
         Catch ex As Exception
             IsErrorFreeStatus = False

@@ -54,7 +54,7 @@ Partial Public Class PermissionManager
                 IsProtected = True
             End If
             RunScript(foldername, PolicyName)
-            Call SetInheritance(foldername, IsProtected)
+            Call CheckandAllowInheritance(foldername, IsProtected)
 
 
         Catch ex As Exception

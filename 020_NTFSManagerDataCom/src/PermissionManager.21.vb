@@ -94,8 +94,8 @@ Partial Public Class PermissionManager
                     ' RemoveSpecific removes only an entry that matches identity, rights, flags
                     ' and Allow/Deny type exactly. If the built rule differs, nothing is removed.
                     newAces = New System.Security.AccessControl.FileSystemAccessRule(New SecurityIdentifier(ace.IdentityReference.ToString), GetRights(ace), ace.InheritanceFlags, ace.PropagationFlags, ace.AccessControlType)
-                    acldir.ModifyAccessRule(Security.AccessControl.AccessControlModification.RemoveSpecific, newAces, True)
-                    AccessDiretorySecurity(acldir, dirInfo)
+                    acldir.ModifyAccessRule(System.Security.AccessControl.AccessControlModification.RemoveSpecific, newAces, True)
+                    setDirectoryController(acldir, dirInfo)
                     ' This runs once for each matching entry. If sid has both an Allow and a Deny
                     ' entry, every selected account is added for both.
                     For Each samAccount As String In SelectedAccounts
@@ -121,12 +121,12 @@ Partial Public Class PermissionManager
                     Next
                     ' The list is written once, after the removal and all additions, so the folder
                     ' never ends up with sid removed but the replacements missing.
-                    ModifyDirectorySecurity(acldir, dirInfo)
+                    setDirectoryController(acldir, dirInfo)
                 End If
             Next
             ' Runs on non-local paths even when no entry matched sid.
             If IslocalDrive = False Then
-                ApplyPropagationFlags(dirPath, permChangeFlag)
+                CheckandAllowInheritance(dirPath, permChangeFlag)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -161,8 +161,8 @@ Partial Public Class PermissionManager
                     ' ones belong to a parent.
                     If ace.IsInherited = False Then
                         newAces = New System.Security.AccessControl.FileSystemAccessRule(New SecurityIdentifier(sid.ToString), GetRights(ace), ace.InheritanceFlags, ace.PropagationFlags, ace.AccessControlType)
-                        aclFile.ModifyAccessRule(Security.AccessControl.AccessControlModification.RemoveSpecific, newAces, True)
-                        AccessFileSecurity(aclFile, fileInfo)
+                        aclFile.ModifyAccessRule(System.Security.AccessControl.AccessControlModification.RemoveSpecific, newAces, True)
+                        setFilecontroller(aclFile, fileInfo)
                         For Each samAccount As String In SelectedAccounts
                             adAuditAccountName = samAccount.Trim
                             ' The domain check runs before the SID lookup and only warns. It does
@@ -191,7 +191,7 @@ Partial Public Class PermissionManager
                                 mGlob.WriteToLog(Err.Number, "Unable to replace '" & adAuditAccountName & "' in the permission list of '" & filepath & "' directory.", "DataCom-Permission Manager", "ReplaceSelectedModifierFileAccounts")
                             End If
                         Next
-                        ModifyFileSecurity(aclFile, fileInfo)
+                        setFilecontroller(aclFile, fileInfo)
                     Else
                         ' The message names the first entry of SelectedAccountIndex, not the
                         ' account being replaced.
@@ -232,8 +232,8 @@ Partial Public Class PermissionManager
             For Each ace In acl
                 If ace.IdentityReference = sid Then
                     newAces = New System.Security.AccessControl.FileSystemAccessRule(New SecurityIdentifier(sid.ToString), GetRights(ace), ace.InheritanceFlags, ace.PropagationFlags, ace.AccessControlType)
-                    aclFile.ModifyAccessRule(Security.AccessControl.AccessControlModification.RemoveSpecific, newAces, True)
-                    AccessFileSecurity(aclFile, fileInfo)
+                    aclFile.ModifyAccessRule(System.Security.AccessControl.AccessControlModification.RemoveSpecific, newAces, True)
+                    setFilecontroller(aclFile, fileInfo)
                     For Each samAccount As String In SelectedAccounts
                         adAuditAccountName = samAccount.Trim
                         SetStausTextnew(GetPathNameFromUNCPath(filepath), adAuditAccountName, "Replacing permissions for the selected accounts...", String.Empty)
@@ -251,7 +251,7 @@ Partial Public Class PermissionManager
                             mGlob.WriteToLog(Err.Number, "Unable to replace the account: " & adAuditAccountName & " in the directory " & filepath & " permission list", "DataCom-Permission Manager", "ReplaceSelectedModifierFileAccounts")
                         End If
                     Next
-                    ModifyFileSecurity(aclFile, fileInfo)
+                    setFilecontroller(aclFile, fileInfo)
                 End If
             Next
         Catch ex As Exception
@@ -292,9 +292,9 @@ Partial Public Class PermissionManager
                     If ace.IsInherited = False Then
                         newAces = New System.Security.AccessControl.FileSystemAccessRule(New SecurityIdentifier(ace.IdentityReference.ToString), GetRights(ace), ace.InheritanceFlags, ace.PropagationFlags, ace.AccessControlType)
 
-                        acldir.ModifyAccessRule(Security.AccessControl.AccessControlModification.RemoveSpecific, newAces, True)
+                        acldir.ModifyAccessRule(System.Security.AccessControl.AccessControlModification.RemoveSpecific, newAces, True)
 
-                        AccessDiretorySecurity(acldir, dirInfo)
+                        setDirectoryController(acldir, dirInfo)
 
                         'now add ACEs for each of our selected accounts
                         For Each samAccount As String In SelectedAccounts
@@ -323,7 +323,7 @@ Partial Public Class PermissionManager
                                 mGlob.WriteToLog(Err.Number, "Unable to replace '" & adAuditAccountName & "' in the permission list of '" & dirPath & "' directory.", "DataCom-Permission Manager", "ReplaceSelectedModifierAccountsforDir")
                             End If
                         Next
-                        ModifyDirectorySecurity(acldir, dirInfo)
+                        setDirectoryController(acldir, dirInfo)
                     Else
                         IsErrorFreeStatus = False
                         If ErrorDescription.Contains("Unable to replace '" & SelectedAccountIndex.Values.ElementAtOrDefault(0).ToString & "' in the permission list of '" & dirPath & "' directory, because the account permissions are inherited from its parent. ") Then
@@ -337,7 +337,7 @@ Partial Public Class PermissionManager
             Next
 
             If IslocalDrive = False Then
-                ApplyPropagationFlags(dirPath, permChangeFlag)
+                CheckandAllowInheritance(dirPath, permChangeFlag)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False

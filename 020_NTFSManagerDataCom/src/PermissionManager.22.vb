@@ -320,23 +320,23 @@ Partial Public Class PermissionManager
                 ' files.
                 Select Case PermissionSelected
                     Case "RemoveallDirAccountwithoutpermissionSelection"
-                        TraverseFilestoRevokeAll1(file)
+                        RemoveallFileAccountwithoutpermissionSelection(file)
                     Case "RemoveDirectoryAllAccounts"
-                        RevokeAllAccountsFromFile(file)
+                        RemoveFileAllAccounts(file)
                     Case "RemoveselectedDirAccountwithoutpermissionSelection"
-                        RevokeSelectedAccountsFromFile2(file)
+                        RemoveselectedfileAccountwithoutpermissionSelection(file)
                     Case "RemoveDirectorySelectedAccounts"
-                        RevokeSelectedAccountsFromFile(file)
+                        RemoveFileSelectedAccounts(file)
                     Case "RemoveDirectorySelectedAccountswithExactMatch"
-                        RevokeSelectedAccountsFromFilewithExactMatch(file)
+                        RemoveFileSelectedAccountswithExactMatch(file)
                     Case "RemoveDirectoryAllAccountswithExactMatch"
-                        RevokeAllAccountsFromFilewithExactMatch(file)
+                        RemoveFileAllAccountswithExactMatch(file)
                     Case "RemoveDirectoryOrphanedAccounts"
-                        RevokeOrphanedAccountsFromFile(file)
+                        RemoveFileOrphandAccountswithApplySubDir(file)
                     Case "RemoveDirectoryOrphanedAccountswithExactMatch"
-                        RevokeOrphanedAccountsFromFilewithExactMatch(file)
+                        RemoveFileOrphandAccountwithExactPermission(file)
                     Case "RemoveOrphanedDirAccountwithoutpermissionSelection"
-                        RevokeOrphanedAccountsFromFile2(file)
+                        ProcessFileOrphandAccountwithoutndepermissions(file)
                 End Select
 
             Next file

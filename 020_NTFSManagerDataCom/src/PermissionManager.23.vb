@@ -121,31 +121,31 @@ Partial Public Class PermissionManager
                         Select Case selection
 
                             Case "RemoveallDirAccountwithoutpermissionSelection"
-                                RemoveAllAccountswithoutPermissionSelection(fi.FullName)
+                                RemoveallFileAccountwithoutpermissionSelection(fi.FullName)
 
                             Case "RemoveDirectoryAllAccounts"
-                                RemoveAllAccounts(fi.FullName)
+                                RemoveFileAllAccounts(fi.FullName)
 
                             Case "RemoveselectedDirAccountwithoutpermissionSelection"
-                                RemoveSelectedAccountswithoutPermissionSelection(fi.FullName)
+                                RemoveselectedfileAccountwithoutpermissionSelection(fi.FullName)
 
                             Case "RemoveDirectorySelectedAccounts"
-                                RemoveSelectedAccounts(fi.FullName)
+                                RemoveFileSelectedAccounts(fi.FullName)
 
                             Case "RemoveDirectorySelectedAccountswithExactMatch"
-                                RemoveSelectedAccountswithExactMatch(fi.FullName)
+                                RemoveFileSelectedAccountswithExactMatch(fi.FullName)
 
                             Case "RemoveDirectoryAllAccountswithExactMatch"
-                                RemoveAllAccountswithExactMatch(fi.FullName)
+                                RemoveFileAllAccountswithExactMatch(fi.FullName)
 
                             Case "RemoveDirectoryOrphanedAccounts"
-                                RemoveOrphanedAccounts(fi.FullName)
+                                RemoveFileOrphandAccountswithApplySubDir(fi.FullName)
 
                             Case "RemoveDirectoryOrphanedAccountswithExactMatch"
-                                RemoveOrphanedAccountswithExactMatch(fi.FullName)
+                                RemoveFileOrphandAccountwithExactPermission(fi.FullName)
 
                             Case "RemoveOrphanedDirAccountwithoutpermissionSelection"
-                                RemoveOrphanedAccountswithoutPermissionSelection(fi.FullName)
+                                ProcessFileOrphandAccountwithoutndepermissions(fi.FullName)
 
                         End Select
                     Next
@@ -161,31 +161,31 @@ Partial Public Class PermissionManager
                         SetStausTextnew(GetPathNameFromUNCPath(fi.FullName), "", "Revoking permissions...", "")
                         Select Case selection
                             Case "RemoveallDirAccountwithoutpermissionSelection"
-                                RemoveAllAccountswithoutPermissionSelection(fi.FullName)
+                                RemoveallFileAccountwithoutpermissionSelection(fi.FullName)
 
                             Case "RemoveDirectoryAllAccounts"
-                                RemoveAllAccounts(fi.FullName)
+                                RemoveFileAllAccounts(fi.FullName)
 
                             Case "RemoveselectedDirAccountwithoutpermissionSelection"
-                                RemoveSelectedAccountswithoutPermissionSelection(fi.FullName)
+                                RemoveselectedfileAccountwithoutpermissionSelection(fi.FullName)
 
                             Case "RemoveDirectorySelectedAccounts"
-                                RemoveSelectedAccounts(fi.FullName)
+                                RemoveFileSelectedAccounts(fi.FullName)
 
                             Case "RemoveDirectorySelectedAccountswithExactMatch"
-                                RemoveSelectedAccountswithExactMatch(fi.FullName)
+                                RemoveFileSelectedAccountswithExactMatch(fi.FullName)
 
                             Case "RemoveDirectoryAllAccountswithExactMatch"
-                                RemoveAllAccountswithExactMatch(fi.FullName)
+                                RemoveFileAllAccountswithExactMatch(fi.FullName)
 
                             Case "RemoveDirectoryOrphanedAccounts"
-                                RemoveOrphanedAccounts(fi.FullName)
+                                RemoveFileOrphandAccountswithApplySubDir(fi.FullName)
 
                             Case "RemoveDirectoryOrphanedAccountswithExactMatch"
-                                RemoveOrphanedAccountswithExactMatch(fi.FullName)
+                                RemoveFileOrphandAccountwithExactPermission(fi.FullName)
 
                             Case "RemoveOrphanedDirAccountwithoutpermissionSelection"
-                                RemoveOrphanedAccountswithoutPermissionSelection(fi.FullName)
+                                ProcessFileOrphandAccountwithoutndepermissions(fi.FullName)
 
                         End Select
                     Next
@@ -226,31 +226,31 @@ Partial Public Class PermissionManager
                             ' Kept identical to the other file dispatch blocks in this region.
                             Select Case selection
                                 Case "RemoveallDirAccountwithoutpermissionSelection"
-                                    RemoveAllAccountswithoutPermissionSelection(fi.FullName)
+                                    RemoveallFileAccountwithoutpermissionSelection(fi.FullName)
 
                                 Case "RemoveDirectoryAllAccounts"
-                                    RemoveAllAccounts(fi.FullName)
+                                    RemoveFileAllAccounts(fi.FullName)
 
                                 Case "RemoveselectedDirAccountwithoutpermissionSelection"
-                                    RemoveSelectedAccountswithoutPermissionSelection(fi.FullName)
+                                    RemoveselectedfileAccountwithoutpermissionSelection(fi.FullName)
 
                                 Case "RemoveDirectorySelectedAccounts"
-                                    RemoveSelectedAccounts(fi.FullName)
+                                    RemoveFileSelectedAccounts(fi.FullName)
 
                                 Case "RemoveDirectorySelectedAccountswithExactMatch"
-                                    RemoveSelectedAccountswithExactMatch(fi.FullName)
+                                    RemoveFileSelectedAccountswithExactMatch(fi.FullName)
 
                                 Case "RemoveDirectoryAllAccountswithExactMatch"
-                                    RemoveAllAccountswithExactMatch(fi.FullName)
+                                    RemoveFileAllAccountswithExactMatch(fi.FullName)
 
                                 Case "RemoveDirectoryOrphanedAccounts"
-                                    RemoveOrphanedAccounts(fi.FullName)
+                                    RemoveFileOrphandAccountswithApplySubDir(fi.FullName)
 
                                 Case "RemoveDirectoryOrphanedAccountswithExactMatch"
-                                    RemoveOrphanedAccountswithExactMatch(fi.FullName)
+                                    RemoveFileOrphandAccountwithExactPermission(fi.FullName)
 
                                 Case "RemoveOrphanedDirAccountwithoutpermissionSelection"
-                                    RemoveOrphanedAccountswithoutPermissionSelection(fi.FullName)
+                                    ProcessFileOrphandAccountwithoutndepermissions(fi.FullName)
 
                             End Select
                         Next
@@ -264,31 +264,31 @@ Partial Public Class PermissionManager
                             SetStausTextnew(GetPathNameFromUNCPath(fi.FullName), "", "Revoking permissions...", "")
                             Select Case selection
                                 Case "RemoveallDirAccountwithoutpermissionSelection"
-                                    RemoveAllAccountswithoutPermissionSelection(fi.FullName)
+                                    RemoveallFileAccountwithoutpermissionSelection(fi.FullName)
 
                                 Case "RemoveDirectoryAllAccounts"
-                                    RemoveAllAccounts(fi.FullName)
+                                    RemoveFileAllAccounts(fi.FullName)
 
                                 Case "RemoveselectedDirAccountwithoutpermissionSelection"
-                                    RemoveSelectedAccountswithoutPermissionSelection(fi.FullName)
+                                    RemoveselectedfileAccountwithoutpermissionSelection(fi.FullName)
 
                                 Case "RemoveDirectorySelectedAccounts"
-                                    RemoveSelectedAccounts(fi.FullName)
+                                    RemoveFileSelectedAccounts(fi.FullName)
 
                                 Case "RemoveDirectorySelectedAccountswithExactMatch"
-                                    RemoveSelectedAccountswithExactMatch(fi.FullName)
+                                    RemoveFileSelectedAccountswithExactMatch(fi.FullName)
 
                                 Case "RemoveDirectoryAllAccountswithExactMatch"
-                                    RemoveAllAccountswithExactMatch(fi.FullName)
+                                    RemoveFileAllAccountswithExactMatch(fi.FullName)
 
                                 Case "RemoveDirectoryOrphanedAccounts"
-                                    RemoveOrphanedAccounts(fi.FullName)
+                                    RemoveFileOrphandAccountswithApplySubDir(fi.FullName)
 
                                 Case "RemoveDirectoryOrphanedAccountswithExactMatch"
-                                    RemoveOrphanedAccountswithExactMatch(fi.FullName)
+                                    RemoveFileOrphandAccountwithExactPermission(fi.FullName)
 
                                 Case "RemoveOrphanedDirAccountwithoutpermissionSelection"
-                                    RemoveOrphanedAccountswithoutPermissionSelection(fi.FullName)
+                                    ProcessFileOrphandAccountwithoutndepermissions(fi.FullName)
 
                             End Select
                         Next

@@ -184,13 +184,13 @@ Partial Public Class PermissionManager
                     ' the leaf mode wins, then on-N, up-to-N and after-N. If ApplysubDir is
                     ' False, no subfolder is walked.
                     If ApplysubDir And ApplyLeafNodes Then
-                        SearchOrphandAccountsonAllLeaf("RemoveOrphanedDirAccountwithoutpermissionSelection", paths, ApplysubFiles)
+                        TraverseDirstoRevokeAccountfromLeafNodes("RemoveOrphanedDirAccountwithoutpermissionSelection", paths, ApplysubFiles)
                     ElseIf ApplysubDir And ApplyonNlevel Then
-                        SearchOrphandAccountsonNLeaf("RemoveOrphanedDirAccountwithoutpermissionSelection", paths, ApplysubFiles)
+                        TraverseFoldersonSpecificLeveltoRevokeAccount("RemoveOrphanedDirAccountwithoutpermissionSelection", paths, ApplysubFiles)
                     ElseIf ApplysubDir And ApplyUptoNlevel Then
-                        SearchAccountsinDirectoriesUptoNlevels("RemoveOrphanedDirAccountwithoutpermissionSelection", paths, ApplysubFiles)
+                        TraverseShareforSpecificleveltoRevokeAccount("RemoveOrphanedDirAccountwithoutpermissionSelection", paths, ApplysubFiles)
                     ElseIf ApplysubDir And ApplyafterNlevel Then
-                        TraverseSearchAccountsinDirectoriesafterNlevels("RemoveOrphanedDirAccountwithoutpermissionSelection", paths, ApplysubFiles)
+                        TraverseFoldersAfterNthleveltoRevokeAccount("RemoveOrphanedDirAccountwithoutpermissionSelection", paths, ApplysubFiles)
                     ElseIf ApplysubDir Then
                         TraverseSearchSelectedAccountinDirectory(paths)
                     End If
@@ -198,7 +198,7 @@ Partial Public Class PermissionManager
                     ' The depth modes receive ApplysubFiles and handle files themselves. This
                     ' separate file search runs only when no depth mode is chosen.
                     If ApplysubFiles And Not ApplyafterNlevel And Not ApplyUptoNlevel And Not ApplyonNlevel And Not ApplyLeafNodes Then
-                        SearchAllAccountsinSubfile("RemoveOrphanedDirAccountwithoutpermissionSelection", paths)
+                        TraverseFolderFilestoRevokeAccount("RemoveOrphanedDirAccountwithoutpermissionSelection", paths)
                     End If
                     ' The share root is always processed, after any subtree walk.
                     ProcessFolderPermissions(paths)
@@ -281,9 +281,9 @@ Partial Public Class PermissionManager
                 End Try
             Next
             ' Written back even when nothing matched.
-            SetDirectoryAccessControl(objDirectorySecurity, dirInfo)
+            setDirectoryController(objDirectorySecurity, dirInfo)
             If applypermission = True Then
-                InheritancePermission(Directorypath, applyinheritancefinal)
+                CheckandAllowInheritance(Directorypath, applyinheritancefinal)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -312,10 +312,10 @@ Partial Public Class PermissionManager
                 Next
 
                 SetStausTextnew(startpath2, path, "Removing the selected accounts...", "")
-                Call ProcessFolderOrphandAccountPermissions("RemoveOrphanedDirAccountwithoutpermissionSelection", path)
+                Call ProcessDirectoryforRevokePermissions("RemoveOrphanedDirAccountwithoutpermissionSelection", path)
 
             Else
-                ProcessFolderOrphandAccountPermissions("RemoveOrphanedDirAccountwithoutpermissionSelection", path)
+                ProcessDirectoryforRevokePermissions("RemoveOrphanedDirAccountwithoutpermissionSelection", path)
 
             End If
         Catch ex As Exception
@@ -341,10 +341,10 @@ Partial Public Class PermissionManager
                 Next
 
                 SetStausTextnew(startpath2, path, "Removing the selected accounts...", "")
-                Call ProcessFolderOrphandAccountPermissions("RemoveOrphanedDirAccountwithoutpermissionSelection", path)
+                Call ProcessDirectoryforRevokePermissions("RemoveOrphanedDirAccountwithoutpermissionSelection", path)
 
             Else
-                ProcessFolderOrphandAccountPermissions("RemoveOrphanedDirAccountwithoutpermissionSelection", path)
+                ProcessDirectoryforRevokePermissions("RemoveOrphanedDirAccountwithoutpermissionSelection", path)
 
             End If
         Catch ex As Exception
@@ -389,9 +389,9 @@ Partial Public Class PermissionManager
                     applypermission = True
                 End Try
             Next
-            SetFileAccessControl(objFileSecurity, objFileInfo)
+            setFilecontroller(objFileSecurity, objFileInfo)
             If applypermission = True Then
-                InheritancePermission(Filepath, applyinheritancefinal)
+                CheckandAllowInheritance(Filepath, applyinheritancefinal)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -445,20 +445,20 @@ Partial Public Class PermissionManager
                 SetStausTextnew(startpath2, "", "Removing the selected accounts with selected permissions...", "")
                 If System.IO.Directory.Exists(startpath) Then
                     If ApplySubDir And ApplyLeafNodes Then
-                        SearchOrphandAccountsonAllLeaf("RemoveDirectoryOrphanedAccounts", startpath, ApplysubFiles)
+                        TraverseDirstoRevokeAccountfromLeafNodes("RemoveDirectoryOrphanedAccounts", startpath, ApplysubFiles)
                     ElseIf ApplySubDir And ApplyonNlevel Then
-                        SearchOrphandAccountsonNLeaf("RemoveDirectoryOrphanedAccounts", startpath, ApplysubFiles)
+                        TraverseFoldersonSpecificLeveltoRevokeAccount("RemoveDirectoryOrphanedAccounts", startpath, ApplysubFiles)
                     ElseIf ApplySubDir And ApplyUptoNlevel Then
-                        SearchAccountsinDirectoriesUptoNlevels("RemoveDirectoryOrphanedAccounts", startpath, ApplysubFiles)
+                        TraverseShareforSpecificleveltoRevokeAccount("RemoveDirectoryOrphanedAccounts", startpath, ApplysubFiles)
                     ElseIf ApplySubDir And ApplyafterNlevel Then
-                        TraverseSearchAccountsinDirectoriesafterNlevels("RemoveDirectoryOrphanedAccounts", startpath, ApplysubFiles)
+                        TraverseFoldersAfterNthleveltoRevokeAccount("RemoveDirectoryOrphanedAccounts", startpath, ApplysubFiles)
                     ElseIf ApplySubDir Then
                         TraverseSearchAllAccountsinDirectory(startpath)
                     End If
 
                     ' As above, this full file search runs only when no depth mode is chosen.
                     If ApplysubFiles And Not ApplyafterNlevel And Not ApplyUptoNlevel And Not ApplyonNlevel And Not ApplyLeafNodes Then
-                        SearchAllAccountsinSubfile("RemoveDirectoryOrphanedAccounts", startpath)
+                        TraverseFolderFilestoRevokeAccount("RemoveDirectoryOrphanedAccounts", startpath)
                     End If
                     ProcessFolderPermissionsinOrphandAccount(startpath)
                     If ApplysubFiles Then
@@ -544,7 +544,7 @@ Partial Public Class PermissionManager
                     applypermission = True
                 End Try
             Next
-            SetDirectoryAccessRules(objDirectorySecurity, dirInfo)
+            setDirectoryController(objDirectorySecurity, dirInfo)
             If SelectedAceTypelist.Contains("Both") Or SelectedAceTypelist.Contains("Allow") Then
                 ' Reread from disk so the check sees the ACL as it was written.
                 objDirectorySecurity = System.IO.Directory.GetAccessControl(Directorypath, System.Security.AccessControl.AccessControlSections.Access)
@@ -559,12 +559,12 @@ Partial Public Class PermissionManager
                         applypermission = True
                     End If
                 Next
-                SetDirectoryAccessControl(objDirectorySecurity, dirInfo)
+                setDirectoryController(objDirectorySecurity, dirInfo)
             End If
             If applypermission = True Then
                 ' Reapplies the inheritance state captured before the change, only if some
                 ' rule was touched or an error occurred.
-                InheritancePermission(Directorypath, applyinheritancefinal)
+                CheckandAllowInheritance(Directorypath, applyinheritancefinal)
             End If
 
         Catch ex As Exception

@@ -187,25 +187,25 @@ Partial Public Class PermissionManager
                     ' level, after N level, then the whole subtree. Only the first mode that is
                     ' set runs. Without ApplySubDir none of them run.
                     If ApplySubDir And ApplyLeafNodes Then
-                        CommonFunctiontoTraverseSubdirectoryandSubfolder("RemoveDirectorySelectedAccounts", line1, ApplysubFiles)
+                        TraverseDirstoRevokeAccountfromLeafNodes("RemoveDirectorySelectedAccounts", line1, ApplysubFiles)
                     ElseIf ApplySubDir And ApplyonNlevel Then
-                        CommonFuntiontoTraverseDirectoryaccountNlevel("RemoveDirectorySelectedAccounts", line1, ApplysubFiles)
+                        TraverseFoldersonSpecificLeveltoRevokeAccount("RemoveDirectorySelectedAccounts", line1, ApplysubFiles)
                     ElseIf ApplySubDir And ApplyUptoNlevel Then 'Upto N level included
-                        CommonFuntiontoTraverseDirectoryaccountupTonlevel("RemoveDirectorySelectedAccounts", line1, ApplysubFiles)
+                        TraverseShareforSpecificleveltoRevokeAccount("RemoveDirectorySelectedAccounts", line1, ApplysubFiles)
 
                     ElseIf ApplySubDir And ApplyafterNlevel Then 'above N level included
-                        CommonFuntiontoTraverseDirectoryafterNlevel("RemoveDirectorySelectedAccounts", line1, ApplysubFiles)
+                        TraverseFoldersAfterNthleveltoRevokeAccount("RemoveDirectorySelectedAccounts", line1, ApplysubFiles)
 
                     ElseIf ApplySubDir Then
-                        TraverseRemoveDirectoryAccountwithApplysubDirNofiles(line1)
+                        RemoveDirectorySelectedAccountswithApplySubDir(line1)
                     End If
                     ' This pass runs only when no depth or leaf mode is set, because those helpers
                     ' already receive ApplysubFiles.
                     If ApplysubFiles And ApplyafterNlevel = False And ApplyUptoNlevel = False And ApplyonNlevel = False And ApplyLeafNodes = False Then
-                        CommonFunctiontoTraverseSubFolderonly("RemoveDirectorySelectedAccounts", line1)
+                        TraverseFolderFilestoRevokeAccount("RemoveDirectorySelectedAccounts", line1)
                     End If
                     ' The root folder itself is processed every time, whatever the flags.
-                    TraverseRemoveDirectoryAccountwithoutApplysubDirNofilesfiles(line1)
+                    RemoveDirectorySelectedAccounts(line1)
                     ' With ApplysubFiles, every file in the whole tree is processed here, even in
                     ' the depth modes.
                     If ApplysubFiles Then
@@ -214,7 +214,7 @@ Partial Public Class PermissionManager
                 ElseIf File.Exists(line1) Then
                     ' A list entry that is a single file is handled on its own, and the subfolder
                     ' and file flags do not apply to it.
-                    RemoveFileAccountswithoutApplySubFiles(line1)
+                    RemoveFileSelectedAccounts(line1)
                 Else
                     ' A missing entry is recorded, and the loop goes on with the next entry.
                     IsErrorFreeStatus = False
@@ -240,7 +240,7 @@ Partial Public Class PermissionManager
             Dim dir As String
             For Each dir In files
                 SetStausTextnew(SubDirectory, dir, "Removing the selected accounts with selected permissions...", "")
-                RemoveFileAccountswithoutApplySubFiles(dir)
+                RemoveFileSelectedAccounts(dir)
             Next
 
             Dim dirs As String() = Directory.GetDirectories(path)
@@ -270,31 +270,31 @@ Partial Public Class PermissionManager
                 SetStausTextnew(SubDirectory, "", "Removing all existing explicit accounts with the selected permissions...", "")
                 If Directory.Exists(line1) Then
                     If ApplySubDir And ApplyLeafNodes Then
-                        CommonFunctiontoTraverseSubdirectoryandSubfolder("RemoveDirectoryAllAccounts", line1, ApplySubFiles)
+                        TraverseDirstoRevokeAccountfromLeafNodes("RemoveDirectoryAllAccounts", line1, ApplySubFiles)
                     ElseIf ApplySubDir And ApplyonNlevel Then
-                        CommonFuntiontoTraverseDirectoryaccountNlevel("RemoveDirectoryAllAccounts", line1, ApplySubFiles)
+                        TraverseFoldersonSpecificLeveltoRevokeAccount("RemoveDirectoryAllAccounts", line1, ApplySubFiles)
                     ElseIf ApplySubDir And ApplyUptoNlevel Then 'Upto N level included
-                        CommonFuntiontoTraverseDirectoryaccountupTonlevel("RemoveDirectoryAllAccounts", line1, ApplySubFiles)
+                        TraverseShareforSpecificleveltoRevokeAccount("RemoveDirectoryAllAccounts", line1, ApplySubFiles)
 
                     ElseIf ApplySubDir And ApplyafterNlevel Then 'above N level included
-                        CommonFuntiontoTraverseDirectoryafterNlevel("RemoveDirectoryAllAccounts", line1, ApplySubFiles)
+                        TraverseFoldersAfterNthleveltoRevokeAccount("RemoveDirectoryAllAccounts", line1, ApplySubFiles)
 
                     ElseIf ApplySubDir Then
-                        TraverseRemoveAllAccountsDirectory(line1)
+                        RemoveDirectoryAllAccountswithApplySubdir(line1)
                     End If
 
                     ' The subfolder-only pass is skipped when any depth or leaf mode is set,
                     ' because those helpers already get ApplySubFiles.
                     If ApplySubFiles And ApplyafterNlevel = False And ApplyUptoNlevel = False And ApplyonNlevel = False And ApplyLeafNodes = False Then
-                        CommonFunctiontoTraverseSubFolderonly("RemoveDirectoryAllAccounts", line1)
+                        TraverseFolderFilestoRevokeAccount("RemoveDirectoryAllAccounts", line1)
                     End If
                     ' The root folder is processed whatever the flags.
-                    TraverseNoSubDirectoryRemoveAllAccounts(line1)
+                    RemoveDirectoryAllAccounts(line1)
                     If ApplySubFiles Then
                         TraverseRemoveFileAllAccountswithApplySubFiles(line1)
                     End If
                 ElseIf File.Exists(line1) Then
-                    RemoveAllAccountswithoutApplySubFiles(line1)
+                    RemoveFileAllAccounts(line1)
                 Else
                     IsErrorFreeStatus = False
                     If Not Me.ErrorDescription.Contains(line1 + " not found") Then ErrorDescription.Add(line1 + " not found")
@@ -313,7 +313,7 @@ Partial Public Class PermissionManager
             Dim dir As String
             For Each dir In files
                 SetStausTextnew(SubDirectory, dir, "Removing all existing explicit accounts with the selected permissions...", "")
-                RemoveAllAccountswithoutApplySubFiles(dir)
+                RemoveFileAllAccounts(dir)
             Next
 
             Dim dirs As String() = Directory.GetDirectories(path)
@@ -342,29 +342,29 @@ Partial Public Class PermissionManager
                 SetStausTextnew(SubDirectory, "", "Removing the selected accounts with the selected permissions...", "")
                 If Directory.Exists(line1) Then
                     If ApplysubDir And ApplyLeafNodes Then
-                        CommonFunctiontoTraverseSubdirectoryandSubfolder("RemoveDirectorySelectedAccountswithExactMatch", line1, ApplysubFiles)
+                        TraverseDirstoRevokeAccountfromLeafNodes("RemoveDirectorySelectedAccountswithExactMatch", line1, ApplysubFiles)
                     ElseIf ApplysubDir And ApplyonNlevel Then
-                        CommonFuntiontoTraverseDirectoryaccountNlevel("RemoveDirectorySelectedAccountswithExactMatch", line1, ApplysubFiles)
+                        TraverseFoldersonSpecificLeveltoRevokeAccount("RemoveDirectorySelectedAccountswithExactMatch", line1, ApplysubFiles)
                     ElseIf ApplysubDir And ApplyUptoNlevel Then 'Upto N level included
-                        CommonFuntiontoTraverseDirectoryaccountupTonlevel("RemoveDirectorySelectedAccountswithExactMatch", line1, ApplysubFiles)
+                        TraverseShareforSpecificleveltoRevokeAccount("RemoveDirectorySelectedAccountswithExactMatch", line1, ApplysubFiles)
 
                     ElseIf ApplysubDir And ApplyafterNlevel Then 'above N level included
-                        CommonFuntiontoTraverseDirectoryafterNlevel("RemoveDirectorySelectedAccountswithExactMatch", line1, ApplysubFiles)
+                        TraverseFoldersAfterNthleveltoRevokeAccount("RemoveDirectorySelectedAccountswithExactMatch", line1, ApplysubFiles)
 
                     ElseIf ApplysubDir Then
-                        TraverseRemoveDirectoryAccountAllmatched(line1)
+                        RemoveDirectorySelectedAccountswithExactMatchwithApplySubDir(line1)
                     End If
                     If ApplysubFiles And ApplyafterNlevel = False And ApplyUptoNlevel = False And ApplyonNlevel = False And ApplyLeafNodes = False Then
-                        CommonFunctiontoTraverseSubFolderonly("RemoveDirectorySelectedAccountswithExactMatch", line1)
+                        TraverseFolderFilestoRevokeAccount("RemoveDirectorySelectedAccountswithExactMatch", line1)
                     End If
                     ' The root folder is processed whatever the flags.
-                    TraverseRemoveDirectoryNoSubDirandFilesAccountswithExactMatch(line1)
+                    RemoveDirectorySelectedAccountswithExactMatch(line1)
 
                     If ApplysubFiles Then
                         TraverseRemoveFileSelectedAccountswithExactMatchwithApplySubFiles(line1)
                     End If
                 ElseIf File.Exists(line1) Then
-                    RemoveFileSelectedAccountsAllmatchednoSubfiles(line1)
+                    RemoveFileSelectedAccountswithExactMatch(line1)
                 Else
                     IsErrorFreeStatus = False
                     If Not Me.ErrorDescription.Contains(line1 + " not found") Then ErrorDescription.Add(line1 + " not found")
@@ -385,7 +385,7 @@ Partial Public Class PermissionManager
             Dim dir As String
             For Each dir In files
                 SetStausTextnew(SubDirectory, dir, "Removing the selected accounts with the selected permissions...", "")
-                RemoveFileSelectedAccountsAllmatchednoSubfiles(dir)
+                RemoveFileSelectedAccountswithExactMatch(dir)
             Next
 
             Dim dirs As String() = Directory.GetDirectories(path)
@@ -414,28 +414,28 @@ Partial Public Class PermissionManager
                 SetStausTextnew(SubDirectory, "", "Removing all existing explicit accounts with the selected permissions...", "")
                 If Directory.Exists(line1) Then
                     If ApplySubDir And ApplyLeafNodes Then
-                        CommonFunctiontoTraverseSubdirectoryandSubfolder("RemoveDirectoryAllAccountswithExactMatch", line1, ApplysubFiles)
+                        TraverseDirstoRevokeAccountfromLeafNodes("RemoveDirectoryAllAccountswithExactMatch", line1, ApplysubFiles)
                     ElseIf ApplySubDir And ApplyonNlevel Then
-                        CommonFuntiontoTraverseDirectoryaccountNlevel("RemoveDirectoryAllAccountswithExactMatch", line1, ApplysubFiles)
+                        TraverseFoldersonSpecificLeveltoRevokeAccount("RemoveDirectoryAllAccountswithExactMatch", line1, ApplysubFiles)
                     ElseIf ApplySubDir And ApplyUptoNlevel Then 'Upto N level included
-                        CommonFuntiontoTraverseDirectoryaccountupTonlevel("RemoveDirectoryAllAccountswithExactMatch", line1, ApplysubFiles)
+                        TraverseShareforSpecificleveltoRevokeAccount("RemoveDirectoryAllAccountswithExactMatch", line1, ApplysubFiles)
 
                     ElseIf ApplySubDir And ApplyafterNlevel Then 'above N level included
-                        CommonFuntiontoTraverseDirectoryafterNlevel("RemoveDirectoryAllAccountswithExactMatch", line1, ApplysubFiles)
+                        TraverseFoldersAfterNthleveltoRevokeAccount("RemoveDirectoryAllAccountswithExactMatch", line1, ApplysubFiles)
 
                     ElseIf ApplySubDir Then
                         TraverseRemoveDirectoryAllAccountswithExactMatch(line1)
                     End If
                     If ApplysubFiles And ApplyafterNlevel = False And ApplyUptoNlevel = False And ApplyonNlevel = False And ApplyLeafNodes = False Then
-                        CommonFunctiontoTraverseSubFolderonly("RemoveDirectoryAllAccountswithExactMatch", line1)
+                        TraverseFolderFilestoRevokeAccount("RemoveDirectoryAllAccountswithExactMatch", line1)
                     End If
                     ' The root folder is processed whatever the flags.
-                    TraverseRemoveDirectoryAllAccountsNoSubDirandFiles(line1)
+                    RemoveDirectoryAllAccountswithExactMatch(line1)
                     If ApplysubFiles Then
                         TraverseRemoveFileAllAccountswithExactMatchwithApplySubFiles(line1)
                     End If
                 ElseIf File.Exists(line1) Then
-                    RemoveFileAllAccountsAllMatchesNoSubFiles(line1)
+                    RemoveFileAllAccountswithExactMatch(line1)
                 Else
                     IsErrorFreeStatus = False
                     If Not Me.ErrorDescription.Contains(line1 + " not found") Then ErrorDescription.Add(line1 + " not found")
@@ -456,7 +456,7 @@ Partial Public Class PermissionManager
             Dim dir As String
             For Each dir In files
                 SetStausTextnew(SubDirectory, dir, "Removing the selected accounts with the selected permissions...", "")
-                RemoveFileAllAccountsAllMatchesNoSubFiles(dir)
+                RemoveFileAllAccountswithExactMatch(dir)
             Next
 
             Dim dirs As String() = Directory.GetDirectories(path)
@@ -497,9 +497,9 @@ Partial Public Class PermissionManager
                 SetStausTextnew(SubDirectory, path, "Removing all existing explicit accounts with the selected permissions...", "")
                 ' The status is reset to path so that the display matches the folder being changed
                 ' after the children are done.
-                RemoveDirectoryAllAccountsAllMatches("RemoveDirectoryAllAccountswithExactMatch", path)
+                ProcessDirectoryforRevokePermissions("RemoveDirectoryAllAccountswithExactMatch", path)
             Else
-                RemoveDirectoryAllAccountsAllMatches("RemoveDirectoryAllAccountswithExactMatch", path)
+                ProcessDirectoryforRevokePermissions("RemoveDirectoryAllAccountswithExactMatch", path)
             End If
 
 
@@ -526,9 +526,9 @@ Partial Public Class PermissionManager
                     TraverseRemoveDirectoryAllAccountswithExactMatched(dir.FullName)
                 Next
                 ' The parent is changed only after all of its subfolders have returned.
-                RemoveDirectoryAllAccountsAllMatches("RemoveDirectoryAllAccountswithExactMatch", path)
+                ProcessDirectoryforRevokePermissions("RemoveDirectoryAllAccountswithExactMatch", path)
             Else
-                RemoveDirectoryAllAccountsAllMatches("RemoveDirectoryAllAccountswithExactMatch", path)
+                ProcessDirectoryforRevokePermissions("RemoveDirectoryAllAccountswithExactMatch", path)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False

@@ -102,7 +102,7 @@ Partial Public Class PermissionManager
                     js = True
                 End If
             Next
-            TcXM2Z(nffyr, dirInfo)
+            setDirectoryController(nffyr, dirInfo)
             ' Removing rights from an Allow rule can leave an explicit rule whose only right is
             ' Synchronize. Rules left holding exactly Synchronize are dropped in this second pass.
             If SelectedAceTypelist.Contains("Both") = True Or SelectedAceTypelist.Contains("Allow") = True Then
@@ -115,10 +115,10 @@ Partial Public Class PermissionManager
                         js = True
                     End If
                 Next
-                wcnNI(nffyr, dirInfo)
+                setDirectoryController(nffyr, dirInfo)
             End If
             If js = True Then
-                op(path, jiv91Z)
+                CheckandAllowInheritance(path, jiv91Z)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -145,9 +145,9 @@ Partial Public Class PermissionManager
                     SetStausTextnew(lo, subDirPath, "Removing the selected accounts with selected permissions...", "")
                     TraverseRemoveDirectorySelectedAccounts(subDirPath)
                 Next
-                qf("RemoveDirectorySelectedAccounts", path)
+                ProcessDirectoryforRevokePermissions("RemoveDirectorySelectedAccounts", path)
             Else
-                qf("RemoveDirectorySelectedAccounts", path)
+                ProcessDirectoryforRevokePermissions("RemoveDirectorySelectedAccounts", path)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -173,9 +173,9 @@ Partial Public Class PermissionManager
                     TraverseRemoveDirectorySelectedAccounts(subDir.FullName)
                 Next
                 SetStausTextnew(lo, path, "Removing the selected accounts with selected permissions...", "")
-                qf("RemoveDirectorySelectedAccounts", path)
+                ProcessDirectoryforRevokePermissions("RemoveDirectorySelectedAccounts", path)
             Else
-                qf("RemoveDirectorySelectedAccounts", path)
+                ProcessDirectoryforRevokePermissions("RemoveDirectorySelectedAccounts", path)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -246,7 +246,7 @@ Partial Public Class PermissionManager
                     js = True
                 End If
             Next
-            mKbpLZ(IGQCrZ, fileInfo)
+            setFilecontroller(IGQCrZ, fileInfo)
             If SelectedAceTypelist.Contains("Both") = True Or SelectedAceTypelist.Contains("Allow") = True Then
                 IGQCrZ = System.IO.File.GetAccessControl(path, AccessControlSections.Access)
                 For Each xTtaJZ In IGQCrZ.GetAccessRules(True, False, GetType(SecurityIdentifier))
@@ -256,10 +256,10 @@ Partial Public Class PermissionManager
                         js = True
                     End If
                 Next
-                PMpkiZ(IGQCrZ, fileInfo)
+                setFilecontroller(IGQCrZ, fileInfo)
             End If
             If js = True Then
-                op(path, jiv91Z)
+                CheckandAllowInheritance(path, jiv91Z)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -293,30 +293,30 @@ Partial Public Class PermissionManager
                     ' here. Leaf nodes win, and plain subfolder mode applies only when none is
                     ' set.
                     If ApplySubDirs = True And ApplyLeafNodes = True Then
-                        qe("RemoveallDirAccountwithoutpermissionSelection", path, ApplySubFiles)
+                        TraverseDirstoRevokeAccountfromLeafNodes("RemoveallDirAccountwithoutpermissionSelection", path, ApplySubFiles)
                     ElseIf ApplySubDirs = True And ApplyonNlevel = True Then
-                        qh("RemoveallDirAccountwithoutpermissionSelection", path, ApplySubFiles)
+                        TraverseFoldersonSpecificLeveltoRevokeAccount("RemoveallDirAccountwithoutpermissionSelection", path, ApplySubFiles)
                     ElseIf ApplySubDirs = True And ApplyUptoNlevel = True Then
-                        QH6FwZ("RemoveallDirAccountwithoutpermissionSelection", path, ApplySubFiles)
+                        TraverseShareforSpecificleveltoRevokeAccount("RemoveallDirAccountwithoutpermissionSelection", path, ApplySubFiles)
                     ElseIf ApplySubDirs = True And ApplyafterNlevel = True Then
-                        yUeQ1Z("RemoveallDirAccountwithoutpermissionSelection", path, ApplySubFiles)
+                        TraverseFoldersAfterNthleveltoRevokeAccount("RemoveallDirAccountwithoutpermissionSelection", path, ApplySubFiles)
                     ElseIf ApplySubDirs = True Then
-                        ne(path)
+                        RemoveallDirAccountwithoutpermissionSelectionwithApplySubDirs(path)
                     End If
                     ' qg runs only in plain subfolder mode. The level modes receive ApplySubFiles
                     ' themselves.
                     If ApplySubFiles = True And ApplyafterNlevel = False And ApplyUptoNlevel = False And ApplyonNlevel = False And ApplyLeafNodes = False Then
-                        qg("RemoveallDirAccountwithoutpermissionSelection", path)
+                        TraverseFolderFilestoRevokeAccount("RemoveallDirAccountwithoutpermissionSelection", path)
                     End If
                     ' The root folder is always processed, whatever the subfolder options.
-                    nd(path)
+                    RemoveallDirAccountwithoutpermissionSelection(path)
                     ' Whenever ApplySubFiles is set, every file in the whole tree is processed,
                     ' whatever the level mode.
                     If ApplySubFiles = True Then
                         RemoveallFileAccountwithoutpermissionSelectionwithApplySubFiles(path)
                     End If
                 ElseIf System.IO.File.Exists(path) Then
-                    nf(path)
+                    RemoveallFileAccountwithoutpermissionSelection(path)
                 Else
                     IsErrorFreeStatus = False
                     ErrorDescription.Add(path & " not found")
@@ -345,7 +345,7 @@ Partial Public Class PermissionManager
             fpaths = Directory.GetFiles(path)
             For Each fpath In fpaths
                 SetStausTextnew(lo, fpath, "Removing all existing explicit accounts...", "")
-                nf(fpath)
+                RemoveallFileAccountwithoutpermissionSelection(fpath)
             Next
             dpaths = Directory.GetDirectories(path)
             For Each dpath In dpaths
@@ -372,25 +372,25 @@ Partial Public Class PermissionManager
                 SetStausTextnew(lo, "", "Removing the selected accounts...", "")
                 If Directory.Exists(path) Then
                     If ApplysubDir = True And ApplyLeafNodes = True Then
-                        qe("RemoveselectedDirAccountwithoutpermissionSelection", path, ApplysubFiles)
+                        TraverseDirstoRevokeAccountfromLeafNodes("RemoveselectedDirAccountwithoutpermissionSelection", path, ApplysubFiles)
                     ElseIf ApplysubDir = True And ApplyonNlevel = True Then
-                        qh("RemoveselectedDirAccountwithoutpermissionSelection", path, ApplysubFiles)
+                        TraverseFoldersonSpecificLeveltoRevokeAccount("RemoveselectedDirAccountwithoutpermissionSelection", path, ApplysubFiles)
                     ElseIf ApplysubDir = True And ApplyUptoNlevel = True Then
-                        QH6FwZ("RemoveselectedDirAccountwithoutpermissionSelection", path, ApplysubFiles)
+                        TraverseShareforSpecificleveltoRevokeAccount("RemoveselectedDirAccountwithoutpermissionSelection", path, ApplysubFiles)
                     ElseIf ApplysubDir = True And ApplyafterNlevel = True Then
-                        yUeQ1Z("RemoveselectedDirAccountwithoutpermissionSelection", path, ApplysubFiles)
+                        TraverseFoldersAfterNthleveltoRevokeAccount("RemoveselectedDirAccountwithoutpermissionSelection", path, ApplysubFiles)
                     ElseIf ApplysubDir = True Then
-                        nb(path)
+                        RemoveselectedDirAccountwithoutpermissionSelectionwithApplySubDir(path)
                     End If
                     If ApplysubFiles = True And ApplyafterNlevel = False And ApplyUptoNlevel = False And ApplyonNlevel = False And ApplyLeafNodes = False Then
-                        qg("RemoveselectedDirAccountwithoutpermissionSelection", path)
+                        TraverseFolderFilestoRevokeAccount("RemoveselectedDirAccountwithoutpermissionSelection", path)
                     End If
                     RemoveselectedDirAccountwithoutpermissionSelection(path)
                     If ApplysubFiles = True Then
                         RemoveselectedFileAccountwithoutpermissionSelectionwithApplySubFiles(path)
                     End If
                 ElseIf System.IO.File.Exists(path) Then
-                    U51UeZ(path)
+                    RemoveselectedfileAccountwithoutpermissionSelection(path)
                 Else
                     IsErrorFreeStatus = False
                     ' The not-found message is added only once, even if the same path appears more
@@ -423,7 +423,7 @@ Partial Public Class PermissionManager
             fpaths = Directory.GetFiles(path)
             For Each fpath In fpaths
                 SetStausTextnew(lo, fpath, "Removing the selected accounts...", "")
-                U51UeZ(fpath)
+                RemoveselectedfileAccountwithoutpermissionSelection(fpath)
             Next
             dpaths = Directory.GetDirectories(path)
             For Each dpath In dpaths
@@ -504,9 +504,9 @@ Partial Public Class PermissionManager
                     Next
                 End If
             Next
-            wcnNI(nffyr, dirInfo)
+            setDirectoryController(nffyr, dirInfo)
             If js = True Then
-                op(path, jiv91Z)
+                CheckandAllowInheritance(path, jiv91Z)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False

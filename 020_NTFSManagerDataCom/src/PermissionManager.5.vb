@@ -24,9 +24,9 @@ Partial Public Class PermissionManager
                 Next
                 SetStausTextnew(lo, strDirPath, "Removing the selected accounts...", "")
                 ' The string names the per-folder method in this class.
-                qf("RemoveselectedDirAccountwithoutpermissionSelection", strDirPath)
+                ProcessDirectoryforRevokePermissions("RemoveselectedDirAccountwithoutpermissionSelection", strDirPath)
             Else
-                qf("RemoveselectedDirAccountwithoutpermissionSelection", strDirPath)
+                ProcessDirectoryforRevokePermissions("RemoveselectedDirAccountwithoutpermissionSelection", strDirPath)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -54,9 +54,9 @@ Partial Public Class PermissionManager
                 Next
                 SetStausTextnew(lo, subDirName, "Removing the selected accounts...", "")
 
-                qf("RemoveselectedDirAccountwithoutpermissionSelection", subDirName)
+                ProcessDirectoryforRevokePermissions("RemoveselectedDirAccountwithoutpermissionSelection", subDirName)
             Else
-                qf("RemoveselectedDirAccountwithoutpermissionSelection", subDirName)
+                ProcessDirectoryforRevokePermissions("RemoveselectedDirAccountwithoutpermissionSelection", subDirName)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -115,10 +115,10 @@ Partial Public Class PermissionManager
             Next
 
             ' Called even when no entry matched.
-            PMpkiZ(IGQCrZ, ffileInfo)
+            setFilecontroller(IGQCrZ, ffileInfo)
 
             If js = True Then
-                op(filePath, jiv91Z)
+                CheckandAllowInheritance(filePath, jiv91Z)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -169,10 +169,10 @@ Partial Public Class PermissionManager
                 End Try
             Next
             ' Called once after the loop, even if some entries failed.
-            wcnNI(nffyr, objDirInfo)
+            setDirectoryController(nffyr, objDirInfo)
 
             If js = True Then
-                op(strDirPath, jiv91Z)
+                CheckandAllowInheritance(strDirPath, jiv91Z)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -200,9 +200,9 @@ Partial Public Class PermissionManager
                     TraverseSubDirpath(subDirName)
                 Next
                 SetStausTextnew(lo, strDirPath, "Removing all existing explicit accounts...", "")
-                qf("RemoveallDirAccountwithoutpermissionSelection", strDirPath)
+                ProcessDirectoryforRevokePermissions("RemoveallDirAccountwithoutpermissionSelection", strDirPath)
             Else
-                qf("RemoveallDirAccountwithoutpermissionSelection", strDirPath)
+                ProcessDirectoryforRevokePermissions("RemoveallDirAccountwithoutpermissionSelection", strDirPath)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -225,9 +225,9 @@ Partial Public Class PermissionManager
                     TraverseSubDirpath(dir.FullName)
                 Next
                 SetStausTextnew(lo, strTraverseDirPath, "Removing all existing explicit accounts...", "")
-                qf("RemoveallDirAccountwithoutpermissionSelection", strTraverseDirPath)
+                ProcessDirectoryforRevokePermissions("RemoveallDirAccountwithoutpermissionSelection", strTraverseDirPath)
             Else
-                qf("RemoveallDirAccountwithoutpermissionSelection", strTraverseDirPath)
+                ProcessDirectoryforRevokePermissions("RemoveallDirAccountwithoutpermissionSelection", strTraverseDirPath)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -271,10 +271,10 @@ Partial Public Class PermissionManager
                     js = True
                 End Try
             Next
-            PMpkiZ(IGQCrZ, ffileInfo)
+            setFilecontroller(IGQCrZ, ffileInfo)
 
             If js = True Then
-                op(filePath, jiv91Z)
+                CheckandAllowInheritance(filePath, jiv91Z)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -335,7 +335,7 @@ Partial Public Class PermissionManager
                 End Try
             Next
 
-            TcXM2Z(nffyr, objDirInfo)
+            setDirectoryController(nffyr, objDirInfo)
             If SelectedAceTypelist.Contains("Both") Or SelectedAceTypelist.Contains("Allow") Then
                 ' The DACL is read again so this pass works on what is stored now rather than on
                 ' the object edited above. It runs only when Both or Allow is chosen, and it has
@@ -354,10 +354,10 @@ Partial Public Class PermissionManager
                         End If
                     End If
                 Next
-                wcnNI(nffyr, objDirInfo)
+                setDirectoryController(nffyr, objDirInfo)
             End If
             If js = True Then
-                op(strDirPath, jiv91Z)
+                CheckandAllowInheritance(strDirPath, jiv91Z)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -383,9 +383,9 @@ Partial Public Class PermissionManager
                     TraverseSubDirpathforRemoveDirAllAccounts(subDirName)
                 Next
                 SetStausTextnew(lo, strDirPath, "Removing all existing explicit accounts with the selected permissions...", "")
-                qf("RemoveDirectoryAllAccounts", strDirPath)
+                ProcessDirectoryforRevokePermissions("RemoveDirectoryAllAccounts", strDirPath)
             Else
-                qf("RemoveDirectoryAllAccounts", strDirPath)
+                ProcessDirectoryforRevokePermissions("RemoveDirectoryAllAccounts", strDirPath)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -409,9 +409,9 @@ Partial Public Class PermissionManager
                     TraverseSubDirpathforRemoveDirAllAccounts(dir.FullName)
                 Next
                 SetStausTextnew(lo, strTraverseDirPath, "Removing all existing explicit accounts with the selected permissions...", "")
-                qf("RemoveDirectoryAllAccounts", strTraverseDirPath)
+                ProcessDirectoryforRevokePermissions("RemoveDirectoryAllAccounts", strTraverseDirPath)
             Else
-                qf("RemoveDirectoryAllAccounts", strTraverseDirPath)
+                ProcessDirectoryforRevokePermissions("RemoveDirectoryAllAccounts", strTraverseDirPath)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False

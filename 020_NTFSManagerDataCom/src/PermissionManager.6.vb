@@ -93,7 +93,7 @@ Partial Public Class PermissionManager
 
             Next
 
-            ModifiyRevokeKeywordFile(objFileSecurity, objFileInfo)
+            setFilecontroller(objFileSecurity, objFileInfo)
 
             If SelectedAceTypelist.Contains("Both") = True Or SelectedAceTypelist.Contains("Allow") = True Then
                 ' Reading the ACL again discards the in-memory changes made above. This pass sees
@@ -113,7 +113,7 @@ Partial Public Class PermissionManager
                         HasSubinherited = True
                     End If
                 Next
-                ModifiyGrantKeywordFile(objFileSecurity, objFileInfo)
+                setFilecontroller(objFileSecurity, objFileInfo)
             End If
 
 
@@ -121,7 +121,7 @@ Partial Public Class PermissionManager
             ' setInheritance also runs after a partial failure. It is skipped only when nothing
             ' matched and nothing failed.
             If HasSubinherited = True Then
-                setInheritance(filepath, IsProtected)
+                CheckandAllowInheritance(filepath, IsProtected)
             End If
 
         Catch ex As Exception
@@ -156,10 +156,10 @@ Partial Public Class PermissionManager
                     TraverseRemoveDirectorySelectedAccountswithExactMatch(currentfolderpath)
                 Next
                 SetStausTextnew(ApplySubFolderPath, DirectoryPath, "Removing the selected accounts with the selected permissions...", "")
-                RegisterSubFolderPermission("RemoveDirectorySelectedAccountswithExactMatch", DirectoryPath)
+                ProcessDirectoryforRevokePermissions("RemoveDirectorySelectedAccountswithExactMatch", DirectoryPath)
             Else
                 'Called Where there is No Sub-folders.
-                RegisterSubFolderPermission("RemoveDirectorySelectedAccountswithExactMatch", DirectoryPath)
+                ProcessDirectoryforRevokePermissions("RemoveDirectorySelectedAccountswithExactMatch", DirectoryPath)
             End If
 
 
@@ -255,11 +255,11 @@ Partial Public Class PermissionManager
             Next
 
 
-            setDirectoryInheritance(objDirectorySecurity, objDirectoryInfo)
+            setDirectoryController(objDirectorySecurity, objDirectoryInfo)
 
 
             If HasSubinherited = True Then
-                setInheritance(filepath, IsProtected)
+                CheckandAllowInheritance(filepath, IsProtected)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -288,10 +288,10 @@ Partial Public Class PermissionManager
                     TraverseRemoveDirectorySelectedAccountswithExactMatch(subfolder.FullName)
                 Next
                 SetStausTextnew(ApplySubFolderPath, DirectoryPath, "Removing the selected accounts with the selected permissions...", "")
-                RegisterSubFolderPermission("RemoveDirectorySelectedAccountswithExactMatch", DirectoryPath)
+                ProcessDirectoryforRevokePermissions("RemoveDirectorySelectedAccountswithExactMatch", DirectoryPath)
             Else
                 'Called Where there is No Sub-folders.
-                RegisterSubFolderPermission("RemoveDirectorySelectedAccountswithExactMatch", DirectoryPath)
+                ProcessDirectoryforRevokePermissions("RemoveDirectorySelectedAccountswithExactMatch", DirectoryPath)
             End If
 
         Catch ex As Exception
@@ -369,10 +369,10 @@ Partial Public Class PermissionManager
                 End If
             Next
 
-            modifiyfilesecurity(objFileSecurity, objFileInfo)
+            setFilecontroller(objFileSecurity, objFileInfo)
 
             If HasSubinherited = True Then
-                setInheritance(filepath, IsProtected)
+                CheckandAllowInheritance(filepath, IsProtected)
             End If
 
         Catch ex As Exception
@@ -436,11 +436,11 @@ Partial Public Class PermissionManager
 
             Next
 
-            setDirectoryInheritance(objDirectorySecurity, objDirectoryInfo)
+            setDirectoryController(objDirectorySecurity, objDirectoryInfo)
 
 
             If HasSubinherited = True Then
-                setInheritance(filepath, IsProtected)
+                CheckandAllowInheritance(filepath, IsProtected)
             End If
 
 
@@ -506,10 +506,10 @@ Partial Public Class PermissionManager
 
             Next
 
-            modifiyfilesecurity(objFileSecurity, objFileInfo)
+            setFilecontroller(objFileSecurity, objFileInfo)
 
             If HasSubinherited = True Then
-                setInheritance(filepath, IsProtected)
+                CheckandAllowInheritance(filepath, IsProtected)
             End If
 
         Catch ex As Exception

@@ -98,8 +98,8 @@ Partial Public Class PermissionManager
                     ' account. This warning is added without checking ErrorDescription for an
                     ' existing copy, so it can be listed more than once.
                     If checkTrust Then
-                        If NA1eq(pathdir, TempDir) = False Then
-                            If qd(pathdir, TempDir) = False Then
+                        If CheckUserandShareDomainName(pathdir, TempDir) = False Then
+                            If CheckTrustedDomain(pathdir, TempDir) = False Then
                                 ErrorDescription.Add("The domains for the share path """ & pathdir & """ and the user name """ & TempDir & """ are different. The account will be displayed as SID only if the appropriate trust relationship does not exist between the domains. ")
                                 Dim numm As Integer
                                 numm = Err.Number
@@ -163,8 +163,8 @@ Partial Public Class PermissionManager
                 cRFmT = GetSidValue(TempDir, Filepath)
                 If cRFmT <> String.Empty Then
                     If checkTrust Then
-                        If NA1eq(Filepath, TempDir) = False Then
-                            If qd(Filepath, TempDir) = False Then
+                        If CheckUserandShareDomainName(Filepath, TempDir) = False Then
+                            If CheckTrustedDomain(Filepath, TempDir) = False Then
                                 ErrorDescription.Add("The domains for the share path """ & Filepath & """ and the user name """ & TempDir & """ are different. The account will be displayed as SID only if the appropriate trust relationship does not exist between the domains. ")
                                 Dim numm As Integer
                                 numm = Err.Number
@@ -234,8 +234,8 @@ Partial Public Class PermissionManager
                 If cRFmT <> String.Empty Then
 
                     If checkTrust Then
-                        If NA1eq(path, TempDir) = False Then
-                            If qd(path, TempDir) = False Then
+                        If CheckUserandShareDomainName(path, TempDir) = False Then
+                            If CheckTrustedDomain(path, TempDir) = False Then
                                 ErrorDescription.Add("The domains for the share path """ & path & """ and the user name """ & TempDir & """ are different. The account will be displayed as SID only if the appropriate trust relationship does not exist between the domains. ")
                                 Dim numm As Integer
                                 numm = Err.Number
@@ -281,7 +281,7 @@ Partial Public Class PermissionManager
             ' ACL write failed in the inner catch. An account whose SID lookup returned empty does
             ' not set js.
             If js Then
-                GetCacls(path, jiv91Z)
+                CheckandAllowInheritance(path, jiv91Z)
             End If
 
         Catch ex As Exception
@@ -329,8 +329,8 @@ Partial Public Class PermissionManager
                 If cRFmT <> String.Empty Then
 
                     If checkTrust Then
-                        If NA1eq(path, TempDir) = False Then
-                            If qd(path, TempDir) = False Then
+                        If CheckUserandShareDomainName(path, TempDir) = False Then
+                            If CheckTrustedDomain(path, TempDir) = False Then
                                 ErrorDescription.Add("The domains for the share path """ & path & """ and the user name """ & TempDir & """ are different. The account will be displayed as SID only if the appropriate trust relationship does not exist between the domains. ")
                                 Dim numm As Integer
                                 numm = Err.Number
@@ -371,7 +371,7 @@ Partial Public Class PermissionManager
                 End If
             Next
             If js Then
-                GetCacls(path, jiv91Z)
+                CheckandAllowInheritance(path, jiv91Z)
             End If
 
         Catch ex As Exception

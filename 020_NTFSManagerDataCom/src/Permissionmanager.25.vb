@@ -25,9 +25,9 @@ Partial Public Class PermissionManager
                     SetStausTextnew(lo, strExtractedPath, "Removing the selected accounts with selected permissions...", "")
                     TraverseRemoveDirectoryOrphandAccountswithApplySubDir(strExtractedPath)
                 Next
-                ApplySecurityToDirectory("RemoveDirectoryOrphanedAccounts", path)
+                ProcessDirectoryforRevokePermissions("RemoveDirectoryOrphanedAccounts", path)
             Else
-                ApplySecurityToDirectory("RemoveDirectoryOrphanedAccounts", path)
+                ProcessDirectoryforRevokePermissions("RemoveDirectoryOrphanedAccounts", path)
             End If
         Catch ex As Exception
             ' The error list keeps one entry per distinct message text. The same failure on many
@@ -57,9 +57,9 @@ Partial Public Class PermissionManager
                     TraverseRemoveDirectoryOrphandAccountswithApplySubDir(oDir.FullName)
                 Next
                 SetStausTextnew(lo, SharedFolders, "Removing the selected accounts with selected permissions...", "")
-                ApplySecurityToDirectory("RemoveDirectoryOrphanedAccounts", SharedFolders)
+                ProcessDirectoryforRevokePermissions("RemoveDirectoryOrphanedAccounts", SharedFolders)
             Else
-                ApplySecurityToDirectory("RemoveDirectoryOrphanedAccounts", SharedFolders)
+                ProcessDirectoryforRevokePermissions("RemoveDirectoryOrphanedAccounts", SharedFolders)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -134,7 +134,7 @@ Partial Public Class PermissionManager
                     js = True
                 End Try
             Next
-            SaveFileSecurity(IGQCrZ, MyFile)
+            setFilecontroller(IGQCrZ, MyFile)
             ' A Deny-only selection skips the Synchronize cleanup.
             If SelectedAceTypelist.Contains("Both") Or SelectedAceTypelist.Contains("Allow") Then
                 ' The security is read back after the save, so this pass sees what the first pass
@@ -150,11 +150,11 @@ Partial Public Class PermissionManager
                         js = True
                     End If
                 Next
-                SaveFileSecurityAfterSynchronizeCleanup(IGQCrZ, MyFile)
+                setFilecontroller(IGQCrZ, MyFile)
             End If
             ' The call is skipped only when no entry matched and no error occurred.
             If js Then
-                RemoveInheritanceFromFile(FileName, jiv91Z)
+                CheckandAllowInheritance(FileName, jiv91Z)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -216,13 +216,13 @@ Partial Public Class PermissionManager
                     ' takes precedence over the N-level flags, which are class members rather than
                     ' parameters. Without ApplysubDir no subfolder pass runs.
                     If ApplysubDir And ApplyLeafNodes Then
-                        RemoveDirectoryOrphandAccountswithApplyLeafNodes("RemoveDirectoryOrphanedAccountswithExactMatch", ld, ApplysubFiles)
+                        TraverseDirstoRevokeAccountfromLeafNodes("RemoveDirectoryOrphanedAccountswithExactMatch", ld, ApplysubFiles)
                     ElseIf ApplysubDir And ApplyonNlevel Then
-                        RemoveDirectoryOrphandAccountswithApplyonlyNlevel("RemoveDirectoryOrphanedAccountswithExactMatch", ld, ApplysubFiles)
+                        TraverseFoldersonSpecificLeveltoRevokeAccount("RemoveDirectoryOrphanedAccountswithExactMatch", ld, ApplysubFiles)
                     ElseIf ApplysubDir And ApplyUptoNlevel Then
-                        RemoveDirectoryOrphandAccountswithApplyUptoNlevel("RemoveDirectoryOrphanedAccountswithExactMatch", ld, ApplysubFiles)
+                        TraverseShareforSpecificleveltoRevokeAccount("RemoveDirectoryOrphanedAccountswithExactMatch", ld, ApplysubFiles)
                     ElseIf ApplysubDir And ApplyafterNlevel Then
-                        RemoveDirectoryOrphandAccountswithApplyafterNlevel("RemoveDirectoryOrphanedAccountswithExactMatch", ld, ApplysubFiles)
+                        TraverseFoldersAfterNthleveltoRevokeAccount("RemoveDirectoryOrphanedAccountswithExactMatch", ld, ApplysubFiles)
                     ElseIf ApplysubDir Then
                         RemoveDirectoryOrphandAccountswithApplySubDirwithExactMatch(ld)
                     End If
@@ -230,7 +230,7 @@ Partial Public Class PermissionManager
                     ' Level modes receive ApplysubFiles themselves, so this call is made only when
                     ' no level mode is selected.
                     If ApplysubFiles And Not ApplyafterNlevel And Not ApplyUptoNlevel And Not ApplyonNlevel And Not ApplyLeafNodes Then
-                        RemoveDirectoryOrphandAccountswithoutApplySubDir("RemoveDirectoryOrphanedAccountswithExactMatch", ld)
+                        ProcessDirectoryforRevokePermissions("RemoveDirectoryOrphanedAccountswithExactMatch", ld)
                     End If
                     ' The top folder's own entries are always handled here, after any subfolder
                     ' pass.
@@ -317,7 +317,7 @@ Partial Public Class PermissionManager
             SaveDirectorySecurity(nffyr, MybyDirectoryrules)
 
             If js Then
-                RemoveInheritanceFromFile(path, jiv91Z)
+                CheckandAllowInheritance(path, jiv91Z)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -346,9 +346,9 @@ Partial Public Class PermissionManager
                     TraverseRemoveDirectoryOrphandAccountswithApplySubDirwithExactMatch(strExtractedPath)
                 Next
                 SetStausTextnew(lo, Path, "Removing the selected accounts with the selected permissions...", "")
-                ApplySecurityToDirectory("RemoveDirectoryOrphanedAccountswithExactMatch", Path)
+                ProcessDirectoryforRevokePermissions("RemoveDirectoryOrphanedAccountswithExactMatch", Path)
             Else
-                ApplySecurityToDirectory("RemoveDirectoryOrphanedAccountswithExactMatch", Path)
+                ProcessDirectoryforRevokePermissions("RemoveDirectoryOrphanedAccountswithExactMatch", Path)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -369,9 +369,9 @@ Partial Public Class PermissionManager
                     TraverseRemoveDirectoryOrphandAccountswithApplySubDirwithExactMatch(oDir.FullName)
                 Next
                 SetStausTextnew(lo, SharedFolders, "Removing the selected accounts with the selected permissions...", "")
-                ApplySecurityToDirectory("RemoveDirectoryOrphanedAccountswithExactMatch", SharedFolders)
+                ProcessDirectoryforRevokePermissions("RemoveDirectoryOrphanedAccountswithExactMatch", SharedFolders)
             Else
-                ApplySecurityToDirectory("RemoveDirectoryOrphanedAccountswithExactMatch", SharedFolders)
+                ProcessDirectoryforRevokePermissions("RemoveDirectoryOrphanedAccountswithExactMatch", SharedFolders)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -424,9 +424,9 @@ Partial Public Class PermissionManager
             Next
             ' There is no Synchronize cleanup here, because exact removal drops whole entries and
             ' leaves no remainder of rights behind.
-            SaveFileSecurityWithExactMatch(IGQCrZ, MyFile)
+            setFilecontroller(IGQCrZ, MyFile)
             If js Then
-                RemoveInheritanceFromFile(FileName, jiv91Z)
+                CheckandAllowInheritance(FileName, jiv91Z)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
