@@ -11,13 +11,13 @@ Imports System.Security.Permissions
 Imports System.Security.AccessControl
 Imports System.Management.Automation
 Partial Public Class PermissionManager
-    Dim objNTFSDACLHandler As DynamicAccessControl.GetDAC
+    Dim objNTFSDACLHandler As DynamicAccessControl.GetDAC = New DynamicAccessControl.GetDAC
     ''' <summary>
     ''' Scratch lists refilled for each access rule inside SeperateBasicandAdvancedPermission. Only
     ''' the advanced list is read afterwards.
     ''' </summary>
-    Private lstFSAdvancedPermission As List(Of String)
-    Private lstFSBasicPermission As List(Of String)
+    Private lstFSAdvancedPermission As List(Of String) = New List(Of String)
+    Private lstFSBasicPermission As List(Of String) = New List(Of String)
     Private m_DelimtoUse1 As String
     Private LTStatus As String
 #Region "Public Method"
@@ -145,7 +145,7 @@ Partial Public Class PermissionManager
             SetStausTextnew(LTStatus, "", "Collecting permissions report...", "")
             ' With no subfolders, this folder's own explicit rules are collected directly.
             If objdir.GetDirectories.Count = 0 Then
-                btnCollectSelectedpathDirPermissionsforData(FolderPath, strCurrentPage)
+                CheckPatternAndCollectRevokeAccount(FolderPath, strCurrentPage)
             Else
                 For Each objfol In objdir.GetDirectories
                     sPath = objfol.FullName
@@ -207,9 +207,9 @@ Partial Public Class PermissionManager
             objdir = New DirectoryInfo(FolderPath)
             SetStausTextnew(LTStatus, FolderPath, "Collecting permissions report...", "")
             If objdir.GetDirectories.Count = 0 Then
-                btnCollectSelectedpathDirPermissionsforData(FolderPath, strCurrentPage)
+                CheckPatternAndCollectRevokeAccount(FolderPath, strCurrentPage)
             Else
-                btnCollectSelectedpathDirPermissionsforData(FolderPath, strCurrentPage)
+                CheckPatternAndCollectRevokeAccount(FolderPath, strCurrentPage)
                 For Each objfol In objdir.GetDirectories
                     sPath = objfol.FullName
                     SetStausTextnew(LTStatus, sPath, "Collecting permissions report...", "")
@@ -237,9 +237,9 @@ Partial Public Class PermissionManager
             ' Each folder is recorded before its subfolders.
             SetStausTextnew(LTStatus, FolderPath, "Collecting permissions report...", "")
             If objdir.GetDirectories.Count = 0 Then
-                btnCollectSelectedpathDirPermissionsforData(FolderPath, strCurrentPage)
+                CheckPatternAndCollectRevokeAccount(FolderPath, strCurrentPage)
             Else
-                btnCollectSelectedpathDirPermissionsforData(FolderPath, strCurrentPage)
+                CheckPatternAndCollectRevokeAccount(FolderPath, strCurrentPage)
                 For Each objfol In objdir.GetDirectories
                     sPath = objfol.FullName
                     SetStausTextnew(LTStatus, sPath, "Collecting permissions report...", "")
@@ -305,7 +305,7 @@ Partial Public Class PermissionManager
             Dim strCurrentdir As String = String.Empty
             Dim bOpenConnection As Boolean = False
             Dim bOpenRecordset As Boolean = False
-            If ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+            If ADConnectionManager.BackEndDatabase = EnumBackEndDatabase.MSAccess Then
                 ' The Access back end uses the PermissionManager.dat file. Any other back end uses
                 ' a connection named after this computer.
                 bOpenConnection = OpenConnection(RecSetEXEC, CurrentPath("PermissionManager.dat", True))
@@ -313,7 +313,7 @@ Partial Public Class PermissionManager
                 bOpenConnection = OpenDBConnectionEx(RecSetEXEC, "NTFSSecurityManager-" & My.Computer.Name)
             End If
             If bOpenConnection = True Then
-                If ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                If ADConnectionManager.BackEndDatabase = EnumBackEndDatabase.MSAccess Then
                     ' The condition 1=2 matches no rows, so the recordset opens empty with only
                     ' the table's columns. AddNew then appends exactly one row to it.
                     strquery = "SELECT * FROM [tblManagerCAPReports] Where 1=2"
@@ -352,13 +352,13 @@ Partial Public Class PermissionManager
             Dim strCurrentdir As String = String.Empty
             Dim bOpenConnection As Boolean = False
             Dim bOpenRecordset As Boolean = False
-            If ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+            If ADConnectionManager.BackEndDatabase = EnumBackEndDatabase.MSAccess Then
                 bOpenConnection = OpenConnection(RecSetEXEC, CurrentPath("PermissionManager.dat", True))
             Else
                 bOpenConnection = OpenDBConnectionEx(RecSetEXEC, "NTFSSecurityManager-" & My.Computer.Name)
             End If
             If bOpenConnection = True Then
-                If ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                If ADConnectionManager.BackEndDatabase = EnumBackEndDatabase.MSAccess Then
                     strquery = "SELECT * FROM [tblManagerReports] Where 1=2"
                     bOpenRecordset = OpenRecordSet(recTemp, strquery, RecSetEXEC, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic, CursorLocationEnum.adUseServer)
                 Else
@@ -400,13 +400,13 @@ Partial Public Class PermissionManager
             Dim strCurrentdir As String = String.Empty
             Dim bOpenConnection As Boolean = False
             Dim bOpenRecordset As Boolean = False
-            If ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+            If ADConnectionManager.BackEndDatabase = EnumBackEndDatabase.MSAccess Then
                 bOpenConnection = OpenConnection(RecSetEXEC, CurrentPath("PermissionManager.dat", True))
             Else
                 bOpenConnection = OpenDBConnectionEx(RecSetEXEC, "NTFSSecurityManager-" & My.Computer.Name)
             End If
             If bOpenConnection = True Then
-                If ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                If ADConnectionManager.BackEndDatabase = EnumBackEndDatabase.MSAccess Then
                     strquery = "SELECT * FROM [tblManagerReports] Where 1=2"
                     bOpenRecordset = OpenRecordSet(recTemp, strquery, RecSetEXEC, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic, CursorLocationEnum.adUseServer)
                 Else

@@ -645,22 +645,22 @@ Partial Public Class PermissionManager
 
             ' The Access back end uses the PermissionManager.dat file that CurrentPath resolves.
             ' Any other back end uses a connection name that includes this computer's name.
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = EnumBackEndDatabase.MSAccess Then
                 Dim sFileName As String = "PermissionManager.dat"
 
-                ConnectionOpened = AccessInterface.OpenConnection(oDatabase, CurrentPath(sFileName, True))
+                ConnectionOpened = mGlob.OpenConnection(oDatabase, CurrentPath(sFileName, True))
 
                 ' oDatabase is declared As Object, so Execute is bound at run time and a missing
                 ' method only shows up as a runtime error.
                 oDatabase.Execute(sSQLString)
 
-                AccessInterface.CloseConnection(oDatabase)
+                mGlob.CloseConnection(oDatabase)
             Else
-                ConnectionOpened = AccessInterface.OpenDBConnectionEx(oDatabase, "NTFSSecurityManager-" & My.Computer.Name)
+                ConnectionOpened = mGlob.OpenDBConnectionEx(oDatabase, "NTFSSecurityManager-" & My.Computer.Name)
 
                 oDatabase.Execute(sSQLString)
 
-                AccessInterface.CloseDBConnectionEx(oDatabase)
+                mGlob.CloseDBConnectionEx(oDatabase)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -683,20 +683,20 @@ Partial Public Class PermissionManager
         Try
             sSQLString = "Delete from " + "[tblManagerReports]"
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = EnumBackEndDatabase.MSAccess Then
                 Dim sFileName As String = "PermissionManager.dat"
 
-                ConnectionOpened = AccessInterface.OpenConnection(oDatabase, CurrentPath(sFileName, True))
+                ConnectionOpened = mGlob.OpenConnection(oDatabase, CurrentPath(sFileName, True))
 
                 oDatabase.Execute(sSQLString)
 
-                AccessInterface.CloseConnection(oDatabase)
+                mGlob.CloseConnection(oDatabase)
             Else
-                ConnectionOpened = AccessInterface.OpenDBConnectionEx(oDatabase, "NTFSSecurityManager-" & My.Computer.Name)
+                ConnectionOpened = mGlob.OpenDBConnectionEx(oDatabase, "NTFSSecurityManager-" & My.Computer.Name)
 
                 oDatabase.Execute(sSQLString)
 
-                AccessInterface.CloseDBConnectionEx(oDatabase)
+                mGlob.CloseDBConnectionEx(oDatabase)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False

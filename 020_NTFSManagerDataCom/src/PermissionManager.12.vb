@@ -27,15 +27,15 @@ Partial Public Class PermissionManager
             lStrSQL = "Delete from [tblManagerReports]"
             ' The Access backend uses a local data file. The other backend opens a connection
             ' keyed to this computer's name.
-            If ADConnectionManager.BackEndDatabase = DataBaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = EnumBackEndDatabase.MSAccess Then
                 Dim strPath = "PermissionManager.dat"
-                lBlnRetVal = Db.OpenConnection(GobjConn, mGlob.CurrentPath(strPath, True))
+                lBlnRetVal = mGlob.OpenConnection(GobjConn, mGlob.CurrentPath(strPath, True))
                 GobjConn.Execute(lStrSQL)
-                Db.CloseConnection(GobjConn)
+                mGlob.CloseConnection(GobjConn)
             Else
-                lBlnRetVal = Db.OpenDBConnectionEx(GobjConn, "NTFSSecurityManager-" & My.Computer.Name)
+                lBlnRetVal = mGlob.OpenDBConnectionEx(GobjConn, "NTFSSecurityManager-" & My.Computer.Name)
                 GobjConn.Execute(lStrSQL)
-                Db.CloseDBConnectionEx(GobjConn)
+                mGlob.CloseDBConnectionEx(GobjConn)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -288,7 +288,7 @@ Partial Public Class PermissionManager
                 If lstrCount <= 3 Then
                     GetSharesFromHost(CurrentPathDir)
                 Else
-                    CheckandapplyInheritance(CurrentPathDir)
+                    Allowrootfolderpermission(CurrentPathDir)
                 End If
             Else
             End If
@@ -333,7 +333,7 @@ Partial Public Class PermissionManager
                     'Preparing the UNC path with the parsed local path
                     lstrNewPath = Path.Combine(lstrhost, lstrLocalPath)
                     'Apply the available share inheritance
-                    CheckandapplyInheritance(lstrNewPath)
+                    Allowrootfolderpermission(lstrNewPath)
                 Else
                     ' The label is reached in two ways: when the path does not exist, or when
                     ' no disk share matched or the share list was empty. Both are reported as
@@ -483,9 +483,9 @@ ErrorHandler:
         ' A path that exists as a directory never takes the file branch. This sub has no Try,
         ' so any exception goes to the caller.
         If Directory.Exists(SharedFolder) Then
-            RemoveSelectedModifierAccountstoRemovefromDir()
+            RemoveSelectedModifierAccountstoRemoveforDir()
         ElseIf File.Exists(SharedFolder) Then
-            RemoveSelectedModifierAccountstoRemovefromFile()
+            RemoveSelectedModifierAccountstoRemoveforFile()
         Else
             IsErrorFreeStatus = False
             If Not ErrorDescription.Contains(CStr(SharedFolder & " not found")) Then

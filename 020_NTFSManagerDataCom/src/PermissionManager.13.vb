@@ -77,7 +77,7 @@ Partial Public Class PermissionManager
             ' Inheritance is reapplied only on non-local paths, and only after the new rules are
             ' written.
             If Not IslocalDrive Then
-                CheckandPerfromInhertance(SharedFolder, isdirectory)
+                CheckandAllowInheritance(SharedFolder, isdirectory)
 
             End If
         Catch ex As Exception
@@ -107,25 +107,25 @@ Partial Public Class PermissionManager
             ' Only the first matching option runs. ApplyLeafNodes wins over the level options, and
             ' the level options are tried in the order on, up to, after.
             If ApplySubDirs And ApplyLeafNodes Then
-                ReplaceTopConPermforDir(ReplaceSid, SharedFolder, ApplySubFiles)
+                TraverseDirstoReplaceModifierAccountOnLeafNodes(ReplaceSid, SharedFolder, ApplySubFiles)
             ElseIf ApplySubDirs And ApplyonNlevel Then
-                ReplaceOnConPermforDir(ReplaceSid, SharedFolder, ApplySubFiles)
+                TraverseShareforOnlyNthLevelFolderstoReplaceModifierAccount(ReplaceSid, SharedFolder, ApplySubFiles)
             ElseIf ApplySubDirs And ApplyUptoNlevel Then
-                ReplaceSubConPermforDir(ReplaceSid, SharedFolder, ApplySubFiles)
+                TraverseShareforSpecificleveltoReplaceModifierAccount(ReplaceSid, SharedFolder, ApplySubFiles)
             ElseIf ApplySubDirs And ApplyafterNlevel Then
-                ReplaceBottomConPermforDir(ReplaceSid, SharedFolder, ApplySubFiles)
+                TraverseSharesAfterNthleveltoReplaceModifierAccount(ReplaceSid, SharedFolder, ApplySubFiles)
             ElseIf ApplySubDirs Then
-                ReplaceSubFoldersforDir(ReplaceSid, SharedFolder)
+                TraverseSharetoReplaceModifierAccount(ReplaceSid, SharedFolder)
             End If
             ' When a level option or leaf nodes is chosen, that routine handles sub-files through
             ' ApplySubFiles, so they are not processed a second time here.
             If ApplySubFiles And Not ApplyafterNlevel And Not ApplyUptoNlevel And Not ApplyonNlevel And Not ApplyLeafNodes Then
-                ReplaceSubFilesforDir(ReplaceSid, SharedFolder)
+                TraverseFilestoReplaceModifierAccount(ReplaceSid, SharedFolder)
             End If
             ' The selected folder itself is replaced last, after any sub-folders and files.
-            ReplaceSelfMod(ReplaceSid, SharedFolder)
+            ReplaceSelectedModifierRootDirAccounts(ReplaceSid, SharedFolder)
         ElseIf File.Exists(SharedFolder) Then
-            ReplaceSelfModforFile(ReplaceSid, SharedFolder)
+            ReplaceSelectedModifierRootFileAccounts(ReplaceSid, SharedFolder)
         Else
             IsErrorFreeStatus = False
             If Not ErrorDescription.Contains(SharedFolder & " not found") Then
@@ -205,7 +205,7 @@ Partial Public Class PermissionManager
             End If
 
             If Not IslocalDrive Then
-                CheckandPerfromInhertance(SharedFolder, isdirectory)
+                CheckandAllowInheritance(SharedFolder, isdirectory)
             End If
 
         Catch ex As Exception
@@ -277,7 +277,7 @@ Partial Public Class PermissionManager
             End If
 
             If Not IslocalDrive Then
-                CheckandPerfromInhertance(SharedFolder, isdirectory)
+                CheckandAllowInheritance(SharedFolder, isdirectory)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -314,17 +314,17 @@ Partial Public Class PermissionManager
                     ' pass.
                     Me.SelectedAccountIndex.TryGetValue(selectedIndex, mod_acc)
                     SetStausTextnew(SharedFolder, mod_acc, "Removing the selected account...", "")
-                    checkandremoveSelectedAccountsForDir(selectedIndex, mod_acc, True)
+                    checkandRemoveSelectedAccountforDir(selectedIndex, mod_acc, True)
                 Next
             Else
                 For Each selectedindexes In lstSelectedIndex
                     Me.SelectedAccountIndex.TryGetValue(selectedindexes, mod_acc)
                     SetStausTextnew(SharedFolder, mod_acc, "Removing the selected account...", "")
-                    checkandremoveSelectedAccountsForDir(selectedindexes, mod_acc, False)
+                    checkandRemoveSelectedAccountforDir(selectedindexes, mod_acc, False)
                 Next
             End If
             If Not IslocalDrive Then
-                CheckandPerfromInhertance(SharedFolder, isdirectory)
+                CheckandAllowInheritance(SharedFolder, isdirectory)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -366,7 +366,7 @@ Partial Public Class PermissionManager
             End If
 
             If Not IslocalDrive Then
-                CheckandPerfromInhertance(SharedFolder, isdirectory)
+                CheckandAllowInheritance(SharedFolder, isdirectory)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False

@@ -377,9 +377,9 @@ Partial Public Class PermissionManager
         Try
             SetStausTextnew(SharedFolder, "", "Updating allow permissions for the selected account...", "")
             If System.IO.Directory.Exists(SharedFolder) = True Then
-                RemoveBasicEmptyAllowRightsAccountFromDirectory(SharedFolder)
+                RemoveBasicEmptyAllowRightsAccountforDir(SharedFolder)
             ElseIf System.IO.File.Exists(SharedFolder) = True Then
-                RemoveBasicEmptyAllowRightsAccountFromFile(SharedFolder)
+                RemoveBasicEmptyAllowRightsAccountforFile(SharedFolder)
             Else
                 IsErrorFreeStatus = False
                 If ErrorDescription.Contains(SharedFolder + " not found") = False Then

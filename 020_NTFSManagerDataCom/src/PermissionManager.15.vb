@@ -97,7 +97,7 @@ Partial Public Class PermissionManager
             ' Share permissions are only updated for remote paths. Local drives get the
             ' file-system change alone.
             If IslocalDrive = False Then
-                SetPermission(strfolder, bUseDACL)
+                CheckandAllowInheritance(strfolder, bUseDACL)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -138,7 +138,7 @@ Partial Public Class PermissionManager
                 End If
             Next
             If IslocalDrive = False Then
-                SetPermission(strfile, bUseDACL)
+                CheckandAllowInheritance(strfile, bUseDACL)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -178,7 +178,7 @@ Partial Public Class PermissionManager
                 End If
             Next
             If IslocalDrive = False Then
-                SetPermission(strfolder, bUseDACL)
+                CheckandAllowInheritance(strfolder, bUseDACL)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -217,7 +217,7 @@ Partial Public Class PermissionManager
                 End If
             Next
             If IslocalDrive = False Then
-                SetPermission(strfile, bUseDACL)
+                CheckandAllowInheritance(strfile, bUseDACL)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -236,9 +236,9 @@ Partial Public Class PermissionManager
         Try
             SetStausTextnew(SharedFolder, "", "Updating allow permissions for the selected account...", "")
             If Directory.Exists(SharedFolder) = True Then
-                UpdateBasicAllowPermissonForDir(SharedFolder)
+                UpdateBasicAllowpermissionforDir(SharedFolder)
             ElseIf File.Exists(SharedFolder) = True Then
-                UpdateBasicAllowpermissiononFile(SharedFolder)
+                UpdateBasicAllowpermissionforFile(SharedFolder)
             Else
                 IsErrorFreeStatus = False
                 If Not ErrorDescription.Contains(SharedFolder & " not found") Then
@@ -340,7 +340,7 @@ Partial Public Class PermissionManager
                 If mGlob.shareEnum.Shares(inc).AccessType = AccessType.Allow And mGlob.shareEnum.Shares(inc).Isinherited = False Then
                     ' Entries with any inheritance or propagation setting go down this branch.
                     ' Entries applying only to this object take the Else branch.
-                    If Not ((mGlob.shareEnum.Shares(inc).inheritanceflag = InheritanceFlagsEnum.InheritanceNone) And (mGlob.shareEnum.Shares(inc).Propagationflag = PropagationFlags.None)) Then
+                    If Not ((mGlob.shareEnum.Shares(inc).inheritanceflag = InheritanceFlags.None) And (mGlob.shareEnum.Shares(inc).Propagationflag = PropagationFlags.None)) Then
                         diAllowDirInfoFolder = New IO.DirectoryInfo(strfolder)
                         ' The descriptor is re-read for every entry, so writes made by earlier
                         ' iterations and by SetPermission are kept when the next rule is added.
@@ -364,7 +364,7 @@ Partial Public Class PermissionManager
                             If IslocalDrive = False Then
                                 ' Share permissions are refreshed after each added entry, not once
                                 ' at the end.
-                                SetPermission(strfolder, bUseDACL)
+                                CheckandAllowInheritance(strfolder, bUseDACL)
                             End If
                         End If
                     Else
@@ -384,7 +384,7 @@ Partial Public Class PermissionManager
                                 sdAllowSDforFolder.AddAccessRule(nAllowFolderSystemAccessRulefolder)
                                 diAllowDirInfoFolder.SetAccessControl(sdAllowSDforFolder)
                                 If IslocalDrive = False Then
-                                    SetPermission(strfolder, bUseDACL)
+                                    CheckandAllowInheritance(strfolder, bUseDACL)
                                 End If
                             End If
                         End If
@@ -412,7 +412,7 @@ Partial Public Class PermissionManager
             For i = 0 To lstSelectedIndex.Count - 1
                 inc = lstSelectedIndex(i)
                 If mGlob.shareEnum.Shares(inc).AccessType = AccessType.Deny And mGlob.shareEnum.Shares(inc).Isinherited = False Then
-                    If Not ((mGlob.shareEnum.Shares(inc).inheritanceflag = InheritanceFlagsEnum.InheritanceNone) And (mGlob.shareEnum.Shares(inc).Propagationflag = PropagationFlags.None)) Then
+                    If Not ((mGlob.shareEnum.Shares(inc).inheritanceflag = InheritanceFlags.None) And (mGlob.shareEnum.Shares(inc).Propagationflag = PropagationFlags.None)) Then
                         ' Same three excluded values as on the allow side. Here they are checked
                         ' before the descriptor is read.
                         If mGlob.shareEnum.Shares(inc).Permissions <> 268435456 And mGlob.shareEnum.Shares(inc).Permissions <> -536805376 And mGlob.shareEnum.Shares(inc).Permissions <> -1610612736 Then
@@ -428,7 +428,7 @@ Partial Public Class PermissionManager
                             sdAllowSDforFolder.AddAccessRule(nDenyFileSystemAccessRulefolder)
                             diAllowDirInfoFolder.SetAccessControl(sdAllowSDforFolder)
                             If IslocalDrive = False Then
-                                SetPermission(strfolder, bUseDACL)
+                                CheckandAllowInheritance(strfolder, bUseDACL)
                             End If
                         End If
                     Else
@@ -450,7 +450,7 @@ Partial Public Class PermissionManager
                                 sdAllowSDforFolder.AddAccessRule(nDenyFolderSystemAccessRulefolder)
                                 diAllowDirInfoFolder.SetAccessControl(sdAllowSDforFolder)
                                 If IslocalDrive = False Then
-                                    SetPermission(strfolder, bUseDACL)
+                                    CheckandAllowInheritance(strfolder, bUseDACL)
                                 End If
                             End If
                         End If

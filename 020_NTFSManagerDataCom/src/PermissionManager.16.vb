@@ -65,7 +65,7 @@ Partial Public Class PermissionManager
                             ' DisableInheritance is called only for paths that are not on a local
                             ' drive, and it gets the inheritance state captured before the write.
                             If IslocalDrive = False Then
-                                DisableInheritance(SelectedSharePermissions, m_IsContainer)
+                                CheckandAllowInheritance(SelectedSharePermissions, m_IsContainer)
                             End If
                         End If
                     End If
@@ -108,7 +108,7 @@ Partial Public Class PermissionManager
                             m_fileAccessControlList.AddAccessRule(m_AccessControlRules)
                             m_fileinfo.SetAccessControl(m_fileAccessControlList)
                             If IslocalDrive = False Then
-                                DisableInheritance(SelectedSharePermissions, m_IsContainer)
+                                CheckandAllowInheritance(SelectedSharePermissions, m_IsContainer)
                             End If
                         End If
                     End If
@@ -143,7 +143,7 @@ Partial Public Class PermissionManager
             m_Directorysecutity.ModifyAccessRule(AccessControlModification.Set, m_AccessControlRules, True)
             m_directoryinfo.SetAccessControl(m_Directorysecutity)
             If IslocalDrive = False Then
-                DisableInheritance(SharepathwithSelecteddirectory, m_IsContainer)
+                CheckandAllowInheritance(SharepathwithSelecteddirectory, m_IsContainer)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -171,7 +171,7 @@ Partial Public Class PermissionManager
             m_fileAccessControlList.ModifyAccessRule(AccessControlModification.Set, m_AccessControlRules, True)
             m_fileinfo.SetAccessControl(m_fileAccessControlList)
             If IslocalDrive = False Then
-                DisableInheritance(SharepathwithSelectedfile, m_IsContainer)
+                CheckandAllowInheritance(SharepathwithSelectedfile, m_IsContainer)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -198,7 +198,7 @@ Partial Public Class PermissionManager
             m_Directorysecutity.ModifyAccessRule(AccessControlModification.Set, m_AccessControlRules, True)
             m_directoryinfo.SetAccessControl(m_Directorysecutity)
             If IslocalDrive = False Then
-                DisableInheritance(SharepathwithSelecteddirectory, m_IsContainer)
+                CheckandAllowInheritance(SharepathwithSelecteddirectory, m_IsContainer)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -226,7 +226,7 @@ Partial Public Class PermissionManager
             m_fileAccessControlList.ModifyAccessRule(AccessControlModification.Set, m_AccessControlRules, True)
             m_fileinfo.SetAccessControl(m_fileAccessControlList)
             If IslocalDrive = False Then
-                DisableInheritance(SharepathwithSelectedfile, m_IsContainer)
+                CheckandAllowInheritance(SharepathwithSelectedfile, m_IsContainer)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -350,7 +350,7 @@ Partial Public Class PermissionManager
         SetStausTextnew(SharedFolder, "", "Allowing inheritance...", "")
         ' No list is read here. True is passed to DisableInheritance whatever state the shared
         ' folder is in.
-        DisableInheritance(SharedFolder, True)
+        CheckandAllowInheritance(SharedFolder, True)
     End Sub
 #End Region
 
@@ -465,7 +465,7 @@ Partial Public Class PermissionManager
                 If (System.IO.Directory.Exists(SelectedSharePermissions)) Then
                     AddnewPermissiontoDirectory(SelectedSharePermissions, True)
                 ElseIf (System.IO.File.Exists(SelectedSharePermissions)) Then
-                    AddNewPermissiontoFile(SelectedSharePermissions, True)
+                    ApplynewPermissiontoFile(SelectedSharePermissions, True)
                 Else
                     IsErrorFreeStatus = False
                     If (Not ErrorDescription.Contains(SelectedSharePermissions & " not found")) Then

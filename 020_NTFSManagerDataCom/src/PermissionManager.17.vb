@@ -119,7 +119,7 @@ Partial Public Class PermissionManager
                 End If
             Next
             setDirectoryController(DirSecurity, DirecInfo)
-            ApplyPropertiesModification(pathdir, trusted)
+            CheckandAllowInheritance(pathdir, trusted)
         Catch ex As Exception
             IsErrorFreeStatus = False
             ' The same message is added only once, since several paths can fail with the same
@@ -213,7 +213,7 @@ Partial Public Class PermissionManager
                 If System.IO.Directory.Exists(strPath) Then
                     ResetExistPermissionInDirectoryforCopy(strPath)
                 ElseIf File.Exists(strPath) Then
-                    LoadFilePermissionProperty(strPath, CopyPermission)
+                    LoadSharePermissionProperty(strPath, CopyPermission)
                     ApplynewPermissiontoFile(strPath, False)
                 Else
                     IsErrorFreeStatus = False
@@ -303,7 +303,7 @@ Partial Public Class PermissionManager
                 End If
             Next
             setDirectoryController(DirSecurity, DirecInfo)
-            ApplyPropertiesModification(strpath, trusted)
+            CheckandAllowInheritance(strpath, trusted)
         Catch ex As Exception
             IsErrorFreeStatus = False
             If ErrorDescription.Contains(Err.Description) Then
@@ -555,7 +555,7 @@ Partial Public Class PermissionManager
             Next
             ' Runs once after all removals, using the protection state read for the last checked
             ' entry. If no entry is checked, trusted keeps its earlier value.
-            ApplyPropertiesModification(StrShareName, trusted)
+            CheckandAllowInheritance(StrShareName, trusted)
         Catch ex As Exception
             IsErrorFreeStatus = False
             If ErrorDescription.Contains(Err.Description) Then

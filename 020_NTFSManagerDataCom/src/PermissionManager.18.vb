@@ -174,10 +174,10 @@ Partial Public Class PermissionManager
 
                     ' This pattern pass runs for every existing directory, whichever branch above
                     ' ran.
-                    RemovePatternSelectedReplaceAccount(SharingFolder)
+                    CheckPatternAndReplaceSelectedAccount(SharingFolder)
 
                 ElseIf File.Exists(SharingFolder) Then
-                    RemoveSelectedReplaceAccountsinFile(SharingFolder)
+                    RemoveRootFileSelectedReplaceAccounts(SharingFolder)
                 Else
                     ' An entry that is neither a directory nor a file is logged as not found, and
                     ' the loop goes on to the next entry.
@@ -219,7 +219,7 @@ Partial Public Class PermissionManager
                         If PathToChkinList.StartsWith(PathToChk, StringComparison.InvariantCultureIgnoreCase) Then
                             ' A folder matching several start patterns, or both a start and an end
                             ' pattern, is processed once per match.
-                            RemoveCurrentSelectedAccountsinFileFolder(strFolderName)
+                            RemoveDirectorySelectedReplaceAccounts(strFolderName)
                         End If
                     Next
                 End If
@@ -228,13 +228,13 @@ Partial Public Class PermissionManager
                     For Each PathToChk In SearchEndStringList
                         strDirName = GetPathNameFromUNCPath(strFolderName)
                         If strDirName.EndsWith(PathToChk, StringComparison.InvariantCultureIgnoreCase) = True Then
-                            RemoveCurrentSelectedAccountsinFileFolder(strFolderName)
+                            RemoveDirectorySelectedReplaceAccounts(strFolderName)
                         End If
                     Next
                 End If
             ElseIf SearchStartStringList.Count = 0 And SearchEndStringList.Count = 0 Then
                 ' With no start or end patterns, every folder passed in is processed.
-                RemoveCurrentSelectedAccountsinFileFolder(strFolderName)
+                RemoveDirectorySelectedReplaceAccounts(strFolderName)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -293,7 +293,7 @@ Partial Public Class PermissionManager
                 SetStausTextnew(_CurrentFolderText, file, "Replacing the selected accounts with permissions...", "")
                 ' Files are passed straight on here, without going through
                 ' CheckPatternAndReplaceSelectedAccount.
-                RemoveSelectedAccountinFiles(file)
+                RemoveFileSelectedReplaceAccounts(file)
             Next
             Dim subdirectories As String() = Directory.GetDirectories(Rootdirectory)    'Gets the Collection of SubDirectoies
             For Each subdirectory As String In subdirectories
@@ -364,7 +364,7 @@ Partial Public Class PermissionManager
                     Dim strfileinfo As FileInfo
                     For Each strfileinfo In SubDir.GetFiles
                         SetStausTextnew(GetPathNameFromUNCPath(strfileinfo.FullName), "", "Replacing permissions for the selected accounts...", "")
-                        RemoveSelectedAccountinFiles(strfileinfo.FullName)
+                        RemoveFileSelectedReplaceAccounts(strfileinfo.FullName)
                     Next
                 End If
 
@@ -426,7 +426,7 @@ Partial Public Class PermissionManager
                     If ApplyFiles Then
                         For Each strfileinfo In SubDir.GetFiles
                             SetStausTextnew(GetPathNameFromUNCPath(strfileinfo.FullName), "", "Replacing permissions for the selected accounts...", "")
-                            RemoveSelectedAccountinFiles(strfileinfo.FullName)
+                            RemoveFileSelectedReplaceAccounts(strfileinfo.FullName)
                         Next
                     End If
                 ' This branch does the same folder and file work as the branch above, minus the
@@ -437,7 +437,7 @@ Partial Public Class PermissionManager
                     If ApplyFiles Then
                         For Each strfileinfo In SubDir.GetFiles
                             SetStausTextnew(GetPathNameFromUNCPath(strfileinfo.FullName), "", "Replacing permissions for the selected accounts...", "")
-                            RemoveSelectedAccountinFiles(strfileinfo.FullName)
+                            RemoveFileSelectedReplaceAccounts(strfileinfo.FullName)
                         Next
                     End If
             End Select
@@ -479,7 +479,7 @@ Partial Public Class PermissionManager
                             Dim strfileinfo As FileInfo
                             For Each strfileinfo In SubDir.GetFiles
                                 SetStausTextnew(GetPathNameFromUNCPath(strfileinfo.FullName), "", "Replacing permissions for the selected accounts...", "")
-                                RemoveSelectedAccountinFiles(strfileinfo.FullName)
+                                RemoveFileSelectedReplaceAccounts(strfileinfo.FullName)
                             Next
                         End If
                     Case Else
@@ -489,7 +489,7 @@ Partial Public Class PermissionManager
                             Dim strfileinfo As FileInfo
                             For Each strfileinfo In SubDir.GetFiles
                                 SetStausTextnew(GetPathNameFromUNCPath(strfileinfo.FullName), "", "Replacing permissions for the selected accounts...", "")
-                                RemoveSelectedAccountinFiles(strfileinfo.FullName)
+                                RemoveFileSelectedReplaceAccounts(strfileinfo.FullName)
                             Next
                         End If
                 End Select

@@ -12,7 +12,7 @@ Partial Public Class PermissionManager
     ''' Reads the central access policy currently applied to a path; in this part it is used only by
     ''' RevokeSpecifiedCAP.
     ''' </summary>
-    Private GetDAC As DynamicAccessControl.GetDAC
+    Private GetDAC As DynamicAccessControl.GetDAC = New DynamicAccessControl.GetDAC
 
     ''' <summary>
     ''' Reset to False at the start of each account-removal method and set True after any removal
@@ -111,11 +111,11 @@ Partial Public Class PermissionManager
                                             ' stops at the first match, so one pass removes at
                                             ' most one rule for the account.
                                             If currentAccessrule.AccessControlType = AccessControlType.Allow Then
-                                                RemoveallowroFiles(foldername, CurrentFileSystemRight, FilecurrentACL, currentAccessrule, aFile, True)
+                                                ReplaceAClEntriesinFiles(foldername, CurrentFileSystemRight, FilecurrentACL, currentAccessrule, aFile, True)
                                                 ACLchanged = True
                                                 Exit For
                                             ElseIf currentAccessrule.AccessControlType = AccessControlType.Deny Then
-                                                RemoveallowroFiles(foldername, CurrentFileSystemRight, FilecurrentACL, currentAccessrule, aFile, True)
+                                                ReplaceAClEntriesinFiles(foldername, CurrentFileSystemRight, FilecurrentACL, currentAccessrule, aFile, True)
                                                 ACLchanged = True
                                                 Exit For
                                             End If
@@ -157,7 +157,7 @@ Partial Public Class PermissionManager
             Next
 
             ' Written back once, after all accounts, and only if a removal was attempted.
-            If ACLchanged = True Then SaveDirectorySecurity(foldername, IsInheritanceDisabled)
+            If ACLchanged = True Then CheckandAllowInheritance(foldername, IsInheritanceDisabled)
 
         Catch ex As Exception
 
@@ -210,11 +210,11 @@ Partial Public Class PermissionManager
                             ' pass to one removed rule per account.
                             If currentAccessrule.IsInherited = False And String.Equals(targetaccountsid, currentAccessrule.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) = True Then
                                 If currentAccessrule.AccessControlType = AccessControlType.Allow Then
-                                    RemoveallowroFiles(foldername, CurrentFileSystemRight, FilecurrentACL, currentAccessrule, aFile, True)
+                                    ReplaceAClEntriesinFiles(foldername, CurrentFileSystemRight, FilecurrentACL, currentAccessrule, aFile, True)
                                     ACLchanged = True
                                     Exit For
                                 ElseIf currentAccessrule.AccessControlType = AccessControlType.Deny Then
-                                    RemoveallowroFiles(foldername, CurrentFileSystemRight, FilecurrentACL, currentAccessrule, aFile, True)
+                                    ReplaceAClEntriesinFiles(foldername, CurrentFileSystemRight, FilecurrentACL, currentAccessrule, aFile, True)
                                     ACLchanged = True
                                     Exit For
                                 End If
@@ -235,7 +235,7 @@ Partial Public Class PermissionManager
                 End If
             Next
 
-            If ACLchanged = True Then SaveDirectorySecurity(foldername, IsInheritanceDisabled)
+            If ACLchanged = True Then CheckandAllowInheritance(foldername, IsInheritanceDisabled)
 
         Catch ex As Exception
 
@@ -293,11 +293,11 @@ Partial Public Class PermissionManager
 
                                         If currentAccessrule.IsInherited = False And String.Equals(targetaccountsid, currentAccessrule.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) = True Then
                                             If currentAccessrule.AccessControlType = AccessControlType.Allow Then
-                                                RemoveAllowRroFolder(foldername, CurrentFileSystemRight, DirectorycurrentACL, currentAccessrule, aFolder, True)
+                                                ReplaceAClEntries(foldername, CurrentFileSystemRight, DirectorycurrentACL, currentAccessrule, aFolder, True)
                                                 ACLchanged = True
                                                 Exit For
                                             ElseIf currentAccessrule.AccessControlType = AccessControlType.Deny Then
-                                                RemoveAllowRroFolder(foldername, CurrentFileSystemRight, DirectorycurrentACL, currentAccessrule, aFolder, True)
+                                                ReplaceAClEntries(foldername, CurrentFileSystemRight, DirectorycurrentACL, currentAccessrule, aFolder, True)
                                                 ACLchanged = True
                                                 Exit For
                                             End If
@@ -329,7 +329,7 @@ Partial Public Class PermissionManager
                 End If
             Next
 
-            If ACLchanged = True Then SaveDirectorySecurity(foldername, IsInheritanceDisabled)
+            If ACLchanged = True Then CheckandAllowInheritance(foldername, IsInheritanceDisabled)
 
         Catch ex As Exception
 
@@ -376,11 +376,11 @@ Partial Public Class PermissionManager
 
                             If currentAccessrule.IsInherited = False And String.Equals(targetaccountsid, currentAccessrule.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) = True Then
                                 If currentAccessrule.AccessControlType = AccessControlType.Allow Then
-                                    RemoveAllowRroFolder(foldername, CurrentFileSystemRight, DirectorycurrentACL, currentAccessrule, aFolder, True)
+                                    ReplaceAClEntries(foldername, CurrentFileSystemRight, DirectorycurrentACL, currentAccessrule, aFolder, True)
                                     ACLchanged = True
                                     Exit For
                                 ElseIf currentAccessrule.AccessControlType = AccessControlType.Deny Then
-                                    RemoveAllowRroFolder(foldername, CurrentFileSystemRight, DirectorycurrentACL, currentAccessrule, aFolder, True)
+                                    ReplaceAClEntries(foldername, CurrentFileSystemRight, DirectorycurrentACL, currentAccessrule, aFolder, True)
                                     ACLchanged = True
                                     Exit For
                                 End If
@@ -401,7 +401,7 @@ Partial Public Class PermissionManager
                 End If
             Next
 
-            If ACLchanged = True Then SaveDirectorySecurity(foldername, IsInheritanceDisabled)
+            If ACLchanged = True Then CheckandAllowInheritance(foldername, IsInheritanceDisabled)
 
         Catch ex As Exception
 
@@ -486,7 +486,7 @@ Partial Public Class PermissionManager
                 ' The revoke script runs before the save. The ACL read above is from before
                 ' revocation.
                 RunScriptToRevokeCAP(foldername)
-                SaveDirectorySecurity(foldername, IsInheritanceDisabled)
+                CheckandAllowInheritance(foldername, IsInheritanceDisabled)
 
             End If
 
@@ -555,7 +555,7 @@ Partial Public Class PermissionManager
             End If
 
             RunScriptToRevokeCAP(foldername)
-            SaveDirectorySecurity(foldername, IsInheritanceDisabled)
+            CheckandAllowInheritance(foldername, IsInheritanceDisabled)
 
         Catch ex As Exception
 

@@ -276,14 +276,14 @@ Partial Public Class PermissionManager
                     If IsGrantActive Then 'Checking whether Grant Permission option is selected or not 
                         ApplynewFilepermissionfromParentnew(FilePath, False)
                     ElseIf IsCopyActive Then 'Checking whether Apply Existing Permissions Is selected or not 
-                        AddCopyPermissiontoFile(FilePath, False)
+                        ApplynewPermissiontoFile(FilePath, False)
                     End If
                 ElseIf ReplacePermissions Then 'Checking Replace permissions condition
                     If IsGrantActive Then 'Checking whether Grant Permission option is selected or not
-                        RemoveExplicitFilepermission(FilePath)
+                        ReplaceAllImmediateChildrenOfFile(FilePath)
                     ElseIf IsCopyActive Then ' Checking whether Apply Existing Permissions Is selected or not 
-                        ReplaceCopyPermissiontoFile(FilePath, CopyPermission)
-                        AddCopyPermissiontoFile(FilePath, False)
+                        LoadSharePermissionProperty(FilePath, CopyPermission)
+                        ApplynewPermissiontoFile(FilePath, False)
                     End If
                 ElseIf RemoveExplicitPermissions Then 'Checking Remove Permissions conditions
                     If IsGrantActive Then 'Checking whether Grant Permission option is selected or not
@@ -293,7 +293,7 @@ Partial Public Class PermissionManager
                         ApplynewFilepermissionfromParentnew(FilePath, False)
                     ElseIf IsCopyActive Then 'Checking whether Apply Existing Permissions Is selected or not
                         RemoveSpecificAccountallpermissionforFile(FilePath)
-                        AddCopyPermissiontoFile(FilePath, False)
+                        ApplynewPermissiontoFile(FilePath, False)
                     End If
                 End If
             End If
@@ -333,9 +333,9 @@ Partial Public Class PermissionManager
                     End If
                 ElseIf ReplacePermissions Then 'Checking Replace permissions condition
                     If IsGrantActive Then 'Checking whether Grant Permission option is selected or not
-                        ReplaceCopyPermissiontoDirectory(dirPath)
+                        Replaceexistingaccountpermissions(dirPath)
                     ElseIf IsCopyActive Then ' Checking whether Apply Existing Permissions Is selected or not 
-                        AddCopyPermissiontoDirectory(dirPath)
+                        ResetExistPermissionInDirectoryforCopy(dirPath)
                     End If
                 ElseIf RemoveExplicitPermissions Then 'Checking Remove Permissions conditions
                     If IsGrantActive Then 'Checking whether Grant Permission option is selected or not

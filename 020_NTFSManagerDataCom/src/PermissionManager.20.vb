@@ -191,7 +191,7 @@ Partial Public Class PermissionManager
                     For Each searchstringstart As String In SearchStartStringList
                         Filenamestringstart = GetPathNameFromUNCPath(item)
                         If Filenamestringstart.StartsWith(searchstringstart, StringComparison.InvariantCultureIgnoreCase) Then
-                            Call ReplaceRootfolderAccount(modifier, item)
+                            Call ReplaceSelectedModifierRootDirAccounts(modifier, item)
                         End If
 
                     Next
@@ -200,14 +200,14 @@ Partial Public Class PermissionManager
                     For Each searchstringend As String In SearchEndStringList
                         Filenamestringend = GetPathNameFromUNCPath(item)
                         If Filenamestringend.EndsWith(searchstringend, StringComparison.InvariantCultureIgnoreCase) Then
-                            Call ReplaceRootfolderAccount(modifier, item)
+                            Call ReplaceSelectedModifierRootDirAccounts(modifier, item)
                         End If
 
                     Next
                 End If
 
             Else
-                Call ReplaceRootfolderAccount(modifier, item)
+                Call ReplaceSelectedModifierRootDirAccounts(modifier, item)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -258,7 +258,7 @@ Partial Public Class PermissionManager
             For Each files In filesList
                 Dim filename As String = GetPathNameFromUNCPath(files)
                 SetStausTextnew(filename, "", "Replacing permissions for the selected accounts...", "")
-                CheckPatternAndReplaceAccountForFiles(modifier, files)
+                ReplaceSelectedModifierFileAccounts(modifier, files)
             Next
 
             foldersList = Directory.GetDirectories(string1)
@@ -407,7 +407,7 @@ Partial Public Class PermissionManager
                 If FilePermission = True Then
                     For Each file In dir.GetFiles
                         SetStausTextnew(GetPathNameFromUNCPath(file.FullName), "", "Replacing permissions for the selected accounts...", "")
-                        CheckPatternAndReplaceAccountForFiles(modifier, file.FullName)
+                        ReplaceSelectedModifierFileAccounts(modifier, file.FullName)
                     Next
                 End If
             Else
@@ -416,7 +416,7 @@ Partial Public Class PermissionManager
                 If FilePermission = True Then
                     For Each file In dir.GetFiles
                         SetStausTextnew(GetPathNameFromUNCPath(file.FullName), "", "Replacing permissions for the selected accounts...", "")
-                        CheckPatternAndReplaceAccountForFiles(modifier, file.FullName)
+                        ReplaceSelectedModifierFileAccounts(modifier, file.FullName)
                     Next
                 End If
             End If
@@ -451,7 +451,7 @@ Partial Public Class PermissionManager
                     If FilePermission = True Then
                         For Each file In dir.GetFiles
                             SetStausTextnew(GetPathNameFromUNCPath(file.FullName), "", "Replacing permissions for the selected accounts...", "")
-                            CheckPatternAndReplaceAccountForFiles(modifier, file.FullName)
+                            ReplaceSelectedModifierFileAccounts(modifier, file.FullName)
                         Next
                     End If
                 Else
@@ -460,7 +460,7 @@ Partial Public Class PermissionManager
                     If FilePermission = True Then
                         For Each file In dir.GetFiles
                             SetStausTextnew(GetPathNameFromUNCPath(file.FullName), "", "Replacing permissions for the selected accounts...", "")
-                            CheckPatternAndReplaceAccountForFiles(modifier, file.FullName)
+                            ReplaceSelectedModifierFileAccounts(modifier, file.FullName)
                         Next
                     End If
                 End If
@@ -522,7 +522,7 @@ Partial Public Class PermissionManager
                 If FilePermission = True Then
                     For Each file In dir.GetFiles
                         SetStausTextnew(GetPathNameFromUNCPath(file.FullName), "", "Replacing permissions for the selected accounts...", "")
-                        CheckPatternAndReplaceAccountForFiles(modifier, file.FullName)
+                        ReplaceSelectedModifierFileAccounts(modifier, file.FullName)
                     Next
                 End If
 
@@ -565,7 +565,7 @@ Partial Public Class PermissionManager
                 For Each subdir In dir.GetDirectories
                     subdirectory = subdir.FullName
                     SetStausTextnew(GetPathNameFromUNCPath(subdirectory), "", "Replacing permissions for the selected accounts...", "")
-                    ProcessSharesAfterNthlevel(subdirectory, Subfolderlevel, modifier, FilePermission)
+                    ProcessFoldersOnAfterNthlevel(subdirectory, Subfolderlevel, modifier, FilePermission)
                 Next
             End If
         Catch ex As Exception

@@ -43,12 +43,12 @@ Partial Public Class PermissionManager
                 End If
             Else
                 SetStausTextnew(GetPathNameFromUNCPath(dirpath), String.Empty, "Replacing permissions for the selected accounts...", String.Empty)
-                ReplaceSelectedModifierAccountsforDirWithInheritance(sid, dirpath)
+                ReplaceSelectedModifierDirAccountsWithofinheritance(sid, dirpath)
                 ' Files directly in the folder are handled only when the caller asks for
                 ' sub-objects. Otherwise only the folder's own list changes.
                 If isincludeSubObjects = True Then
                     SetStausTextnew(GetPathNameFromUNCPath(dirpath), String.Empty, "Replacing permissions for the selected accounts...", String.Empty)
-                    ReplaceSelectedModifierFileAccountsInDir(sid, dirpath)
+                    TraverseFilestoReplaceModifierAccount(sid, dirpath)
                 End If
             End If
 

@@ -319,11 +319,11 @@ Partial Public Class PermissionManager
             ' matching none of the three names collects nothing.
             If SearchStartStringList.Count = 0 And SearchEndStringList.Count = 0 Then
                 If String.Equals(selection, "SearchselectedAccountpath", StringComparison.InvariantCultureIgnoreCase) Then
-                    CollectSelectedAccountsfromDirectory(filePath)
+                    CollectSelectedAccountDirPermissions(filePath)
                 ElseIf String.Equals(selection, "Searchselectedpath", StringComparison.InvariantCultureIgnoreCase) Then
-                    CollectSelectedPathfromDirectory(filePath)
+                    btnCollectSelectedpathDirPermissions(filePath)
                 ElseIf String.Equals(selection, "SearchOrphanedAccountpath", StringComparison.InvariantCultureIgnoreCase) Then
-                    CollectOrphanedAccountsfromDirectory(filePath)
+                    ProcessOrphanedAccountDirPermission(filePath)
                 End If
             Else
                 ' Prefixes and suffixes are combined as alternatives. Each matching entry triggers
@@ -335,11 +335,11 @@ Partial Public Class PermissionManager
                         ' The comparison ignores case, so a prefix of "Data" also matches "DATA".
                         If pathName.StartsWith(startString, StringComparison.InvariantCultureIgnoreCase) Then
                             If String.Equals(selection, "SearchselectedAccountpath", StringComparison.InvariantCultureIgnoreCase) Then
-                                CollectSelectedAccountsfromDirectory(filePath)
+                                CollectSelectedAccountDirPermissions(filePath)
                             ElseIf String.Equals(selection, "Searchselectedpath", StringComparison.InvariantCultureIgnoreCase) Then
-                                CollectSelectedPathfromDirectory(filePath)
+                                btnCollectSelectedpathDirPermissions(filePath)
                             ElseIf String.Equals(selection, "SearchOrphanedAccountpath", StringComparison.InvariantCultureIgnoreCase) Then
-                                CollectOrphanedAccountsfromDirectory(filePath)
+                                ProcessOrphanedAccountDirPermission(filePath)
                             End If
                         End If
                     Next
@@ -349,11 +349,11 @@ Partial Public Class PermissionManager
                         pathName = GetPathNameFromUNCPath(filePath)
                         If (pathName.EndsWith(endString, StringComparison.InvariantCultureIgnoreCase)) Then
                             If String.Equals(selection, "SearchselectedAccountpath", StringComparison.InvariantCultureIgnoreCase) Then
-                                CollectSelectedAccountsfromDirectory(filePath)
+                                CollectSelectedAccountDirPermissions(filePath)
                             ElseIf String.Equals(selection, "Searchselectedpath", StringComparison.InvariantCultureIgnoreCase) Then
-                                CollectSelectedPathfromDirectory(filePath)
+                                btnCollectSelectedpathDirPermissions(filePath)
                             ElseIf String.Equals(selection, "SearchOrphanedAccountpath", StringComparison.InvariantCultureIgnoreCase) Then
-                                CollectOrphanedAccountsfromDirectory(filePath)
+                                ProcessOrphanedAccountDirPermission(filePath)
                             End If
                         End If
                     Next
@@ -383,11 +383,11 @@ Partial Public Class PermissionManager
             For Each filePath As String In files
                 SetStausTextnew(GetPathNameFromUNCPath(filePath), "", "Collecting permissions report...", "")
                 If String.Equals(selection, "SearchselectedAccountpath", StringComparison.InvariantCultureIgnoreCase) Then
-                    CollectSelectedAccountsfromFile(filePath)
+                    CollectSelectedAccountFilePermissions(filePath)
                 ElseIf String.Equals(selection, "Searchselectedpath", StringComparison.InvariantCultureIgnoreCase) Then
-                    CollectSelectedPathfromFile(filePath)
+                    btnCollectSelectedPathFilePermissions(filePath)
                 ElseIf String.Equals(selection, "SearchOrphanedAccountpath", StringComparison.InvariantCultureIgnoreCase) Then
-                    CollectOrphanedAccountsfromFile(filePath)
+                    ProcessOrphanedAccountFilePermission(filePath)
                 End If
             Next
             subDirectories = Directory.GetDirectories(currentPath)
@@ -482,11 +482,11 @@ Partial Public Class PermissionManager
                     For Each fi As FileInfo In dirinfo.GetFiles()
                         SetStausTextnew(GetPathNameFromUNCPath(fi.FullName), "", "Collecting permissions report...", "")
                         If (String.Equals(selection, "SearchselectedAccountpath", StringComparison.InvariantCultureIgnoreCase)) Then
-                            CollectSelectedAccountsfromFile(fi.FullName)
+                            CollectSelectedAccountFilePermissions(fi.FullName)
                         ElseIf (String.Equals(selection, "Searchselectedpath", StringComparison.InvariantCultureIgnoreCase)) Then
-                            CollectSelectedPathfromFile(fi.FullName)
+                            btnCollectSelectedPathFilePermissions(fi.FullName)
                         ElseIf (String.Equals(selection, "SearchOrphanedAccountpath", StringComparison.InvariantCultureIgnoreCase)) Then
-                            CollectOrphanedAccountsfromFile(fi.FullName)
+                            ProcessOrphanedAccountFilePermission(fi.FullName)
                         End If
                     Next
                 End If
@@ -540,11 +540,11 @@ Partial Public Class PermissionManager
                     For Each fi As FileInfo In dirinfo.GetFiles()
                         SetStausTextnew(GetPathNameFromUNCPath(fi.FullName), "", "Collecting permissions report...", "")
                         If (String.Equals(selection, "SearchselectedAccountpath", StringComparison.InvariantCultureIgnoreCase)) Then
-                            CollectSelectedAccountsfromFile(fi.FullName)
+                            CollectSelectedAccountFilePermissions(fi.FullName)
                         ElseIf (String.Equals(selection, "Searchselectedpath", StringComparison.InvariantCultureIgnoreCase)) Then
-                            CollectSelectedPathfromFile(fi.FullName)
+                            btnCollectSelectedPathFilePermissions(fi.FullName)
                         ElseIf (String.Equals(selection, "SearchOrphanedAccountpath", StringComparison.InvariantCultureIgnoreCase)) Then
-                            CollectOrphanedAccountsfromFile(fi.FullName)
+                            ProcessOrphanedAccountFilePermission(fi.FullName)
                         End If
                     Next
                 End If
@@ -556,11 +556,11 @@ Partial Public Class PermissionManager
                     For Each fi As FileInfo In dirinfo.GetFiles()
                         SetStausTextnew(GetPathNameFromUNCPath(fi.FullName), "", "Collecting permissions report...", "")
                         If (String.Equals(selection, "SearchselectedAccountpath", StringComparison.InvariantCultureIgnoreCase)) Then
-                            CollectSelectedAccountsfromFile(fi.FullName)
+                            CollectSelectedAccountFilePermissions(fi.FullName)
                         ElseIf (String.Equals(selection, "Searchselectedpath", StringComparison.InvariantCultureIgnoreCase)) Then
-                            CollectSelectedPathfromFile(fi.FullName)
+                            btnCollectSelectedPathFilePermissions(fi.FullName)
                         ElseIf (String.Equals(selection, "SearchOrphanedAccountpath", StringComparison.InvariantCultureIgnoreCase)) Then
-                            CollectOrphanedAccountsfromFile(fi.FullName)
+                            ProcessOrphanedAccountFilePermission(fi.FullName)
                         End If
                     Next
                 End If

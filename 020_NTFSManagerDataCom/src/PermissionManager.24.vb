@@ -39,7 +39,7 @@ Partial Public Class PermissionManager
                     Next subDirectory
 
                     SetStausTextnew(GetPathNameFromUNCPath(path), "", "Collecting permissions report...", "")
-                    ProcessFolderDirectoryPermissions(path, ParamName)
+                    CheckPatternAndCollectRevokeAccount(path, ParamName)
                     If ApplyinheritanceSubFiles Then
                         For Each fileItem In dirInfo.GetFiles()
                             SetStausTextnew(GetPathNameFromUNCPath(fileItem.FullName), "", "Collecting permissions report...", "")
@@ -47,11 +47,11 @@ Partial Public Class PermissionManager
                             ' skips every file but still passes the folder to
                             ' ProcessFolderDirectoryPermissions.
                             If String.Equals(ParamName, "SearchselectedAccountpath", StringComparison.InvariantCultureIgnoreCase) Then
-                                ProcessFilePermissionsinSelectedAccount(fileItem.FullName)
+                                CollectSelectedAccountFilePermissions(fileItem.FullName)
                             ElseIf String.Equals(ParamName, "Searchselectedpath", StringComparison.InvariantCultureIgnoreCase) Then
-                                ProcessFilePermissionsinSelectedpath(fileItem.FullName)
+                                btnCollectSelectedPathFilePermissions(fileItem.FullName)
                             ElseIf String.Equals(ParamName, "SearchOrphanedAccountpath", StringComparison.InvariantCultureIgnoreCase) Then
-                                ProcessFileOrphanedAccountPermissions(fileItem.FullName)
+                                ProcessOrphanedAccountFilePermission(fileItem.FullName)
                             End If
 
                         Next fileItem
@@ -61,16 +61,16 @@ Partial Public Class PermissionManager
                 Else
 
                     SetStausTextnew(GetPathNameFromUNCPath(path), "", "Collecting permissions report...", "")
-                    ProcessFolderDirectoryPermissions(path, ParamName)
+                    CheckPatternAndCollectRevokeAccount(path, ParamName)
                     If ApplyinheritanceSubFiles Then
                         For Each fileItem In dirInfo.GetFiles()
                             SetStausTextnew(GetPathNameFromUNCPath(fileItem.FullName), "", "Collecting permissions report...", "")
                             If String.Equals(ParamName, "SearchselectedAccountpath", StringComparison.InvariantCultureIgnoreCase) Then
-                                ProcessFilePermissionsinSelectedAccount(fileItem.FullName)
+                                CollectSelectedAccountFilePermissions(fileItem.FullName)
                             ElseIf String.Equals(ParamName, "Searchselectedpath", StringComparison.InvariantCultureIgnoreCase) Then
-                                ProcessFilePermissionsinSelectedpath(fileItem.FullName)
+                                btnCollectSelectedPathFilePermissions(fileItem.FullName)
                             ElseIf String.Equals(ParamName, "SearchOrphanedAccountpath", StringComparison.InvariantCultureIgnoreCase) Then
-                                ProcessFileOrphanedAccountPermissions(fileItem.FullName)
+                                ProcessOrphanedAccountFilePermission(fileItem.FullName)
                             End If
 
                         Next fileItem
@@ -141,18 +141,18 @@ Partial Public Class PermissionManager
             Else
                 SetStausTextnew(GetPathNameFromUNCPath(path), "", "Collecting permissions report...", "")
                 If String.Equals(ParamName, "SearchselectedAccountpath", StringComparison.InvariantCultureIgnoreCase) Then
-                    ProcessDirectorySelectedpermisionforSelectedAccount(path, "SearchselectedAccountpath")
+                    CheckPatternAndCollectRevokeAccount(path, "SearchselectedAccountpath")
                 ElseIf String.Equals(ParamName, "Searchselectedpath", StringComparison.InvariantCultureIgnoreCase) Then
-                    ProcessDirectorySelectedpermisionforSelectedpath(path, "Searchselectedpath")
+                    CheckPatternAndCollectRevokeAccount(path, "Searchselectedpath")
                 ElseIf String.Equals(ParamName, "SearchOrphanedAccountpath", StringComparison.InvariantCultureIgnoreCase) Then
-                    ProcessOrphanedAccountPermissions(path)
+                    ProcessOrphanedAccountDirPermission(path)
                 End If
 
                 ' Files are handled only at the target depth, through the folder-level file
                 ' routine, not one by one.
                 If ApplyinheritanceSubFiles Then
                     SetStausTextnew(GetPathNameFromUNCPath(path), "", "Collecting permissions report...", "")
-                    ProcessFolderSelectedFilePermissions(path, ParamName)
+                    TraverseFilestoRevokeAccount(path, ParamName)
 
 
                 End If
@@ -453,7 +453,7 @@ Partial Public Class PermissionManager
                     ElseIf ApplySubDir And ApplyafterNlevel Then
                         TraverseFoldersAfterNthleveltoRevokeAccount("RemoveDirectoryOrphanedAccounts", startpath, ApplysubFiles)
                     ElseIf ApplySubDir Then
-                        TraverseSearchAllAccountsinDirectory(startpath)
+                        RemoveDirectoryOrphandAccountswithApplySubDir(startpath)
                     End If
 
                     ' As above, this full file search runs only when no depth mode is chosen.
@@ -462,11 +462,11 @@ Partial Public Class PermissionManager
                     End If
                     ProcessFolderPermissionsinOrphandAccount(startpath)
                     If ApplysubFiles Then
-                        ProcessFolderOrphandAccountandPermissions(startpath)
+                        TraverseRemoveFileOrphandAccountswithApplySubDir(startpath)
                     End If
 
                 ElseIf System.IO.File.Exists(startpath) Then
-                    ProcessFileOrphanedAccountandSelectedpermissions(startpath)
+                    RemoveFileOrphandAccountswithApplySubDir(startpath)
                 Else
 
                     IsErrorFreeStatus = False
@@ -499,7 +499,7 @@ Partial Public Class PermissionManager
             dirInfo = New DirectoryInfo(Directorypath)
             ' The rights to remove come from the current selection and are read once per
             ' folder.
-            TargetAclRights = CollectSelectedPermissionforRevoke()
+            TargetAclRights = CollectSelectedPermission()
             objDirectorySecurity = System.IO.Directory.GetAccessControl(Directorypath, System.Security.AccessControl.AccessControlSections.Access)
             applypermission = False
             If objDirectorySecurity.AreAccessRulesProtected = True Then 'Enable the Inheritance

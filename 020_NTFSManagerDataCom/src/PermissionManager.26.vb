@@ -155,11 +155,11 @@ Partial Public Class PermissionManager
             Accesscontrollist = DirectorySecurity.GetAccessRules(True, False, GetType(System.Security.Principal.SecurityIdentifier))
             For Each EachAccessRule In Accesscontrollist
                 If EachAccessRule.IsInherited = False And OrphanedSID.Contains(EachAccessRule.IdentityReference.ToString()) Then
-                    AccessList = GetPermissionString(EachAccessRule.FileSystemRights)
+                    AccessList = SeperateBasicandAdvancedPermission(EachAccessRule.FileSystemRights)
                     ApplyToString = GetApplyTo(EachAccessRule.InheritanceFlags, EachAccessRule.PropagationFlags, path)
                     AccessType = EachAccessRule.AccessControlType.ToString
                     IsAccessFound = True
-                    SetPermissionOrphanedAccountReport(path, EachAccessRule.IdentityReference.ToString(), AccessList, AccessType, ApplyToString, "No")
+                    StoreCollectedPermissions(path, EachAccessRule.IdentityReference.ToString(), AccessList, AccessType, ApplyToString, "No")
                 End If
             Next
         Catch Ex As Exception
@@ -253,11 +253,11 @@ Partial Public Class PermissionManager
             Accesscontrollist = FileSecurity.GetAccessRules(True, False, GetType(System.Security.Principal.SecurityIdentifier))
             For Each EachAccessRule In Accesscontrollist
                 If EachAccessRule.IsInherited = False And OrphanedSID.Contains(EachAccessRule.IdentityReference.ToString()) Then
-                    AccessList = GetPermissionString(EachAccessRule.FileSystemRights)
+                    AccessList = SeperateBasicandAdvancedPermission(EachAccessRule.FileSystemRights)
                     ApplyToString = GetApplyTo(EachAccessRule.InheritanceFlags, EachAccessRule.PropagationFlags, path)
                     AccessType = EachAccessRule.AccessControlType.ToString
                     IsAccessFound = True
-                    SetPermissionOrphanedAccountReport(path, EachAccessRule.IdentityReference.ToString(), AccessList, AccessType, ApplyToString, "No")
+                    StoreCollectedPermissions(path, EachAccessRule.IdentityReference.ToString(), AccessList, AccessType, ApplyToString, "No")
                 End If
             Next
 
@@ -314,10 +314,10 @@ Partial Public Class PermissionManager
 
     Private Sub ReplaceExistPermissionInDirectory(directoryPath As String, SID As String)
         Try
-            AccessType = GetAccessControlType()
+            AccessType = GetselectedAccessControlType()
             InheritanceFlag = GetselectedInheritenceflag()
             PropagationFlag = GetselectedPropagationflag()
-            Rights = CollectSelectedPermission()
+            fileSystemRight = CollectSelectedPermission()
             Dim DirInfo = New DirectoryInfo(directoryPath)
             dir_rules = Directory.GetAccessControl(directoryPath, AccessControlSections.Access)
 
@@ -331,7 +331,7 @@ Partial Public Class PermissionManager
             AccSid = GetSidValue(AccountName, directoryPath)
             SetStausTextnew(rtName, AccountName, " Replacing existing account permissions with the new permissions...", "")
             If AccSid <> String.Empty Then
-                Dim accessrule As FileSystemAccessRule = New FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(AccSid), Rights, InheritanceFlag, PropagationFlag, AccessType)
+                Dim accessrule As FileSystemAccessRule = New FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(AccSid), fileSystemRight, InheritanceFlag, PropagationFlag, AccessType)
                 For Each Access_Rule In dir_rules.GetAccessRules(True, False, GetType(System.Security.Principal.SecurityIdentifier))
                     If Not Access_Rule.IsInherited And String.Equals(AccSid, Access_Rule.IdentityReference.ToString(), StringComparison.InvariantCultureIgnoreCase) Then
                         ModifyDirectoryFullControlRights(accessrule, dir_rules, DirInfo)
@@ -342,7 +342,7 @@ Partial Public Class PermissionManager
             End If
 ApplyRemainingRights:
             ModifyRestofDirectoryRight(dir_rules, DirInfo)
-            SetDirectoryAclInstance(directoryPath, Inheritvalue)
+            CheckandAllowInheritance(directoryPath, Inheritvalue)
         Catch ex As Exception
             IsErrorFreeStatus = False
             If Not ErrorDescription.Contains(Err.Description) Then ErrorDescription.Add(Err.Description)
@@ -352,10 +352,10 @@ ApplyRemainingRights:
 
     Private Sub ReplaceExistPermissionInFile(file As String, SID As String)
         Try
-            AccessType = GetAccessControlType()
+            AccessType = GetselectedAccessControlType()
             InheritanceFlag = InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit
             PropagationFlag = PropagationFlags.None
-            Rights = CollectSelectedPermission()
+            fileSystemRight = CollectSelectedPermission()
             Dim DirInfo = New DirectoryInfo(file)
             dir_rules = Directory.GetAccessControl(file, AccessControlSections.Access)
             If dir_rules.AreAccessRulesProtected Then
@@ -368,7 +368,7 @@ ApplyRemainingRights:
             AccSid = GetSidValue(AccountName, file)
             SetStausTextnew(rtName, AccountName, " Replacing existing account permissions with the new permissions...", "")
             If AccSid <> String.Empty Then
-                Dim accessrule As FileSystemAccessRule = New FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(AccSid), Rights, InheritanceFlag, PropagationFlag, AccessType)
+                Dim accessrule As FileSystemAccessRule = New FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(AccSid), fileSystemRight, InheritanceFlag, PropagationFlag, AccessType)
                 For Each Access_Rule In dir_rules.GetAccessRules(True, False, GetType(System.Security.Principal.SecurityIdentifier))
                     If Not Access_Rule.IsInherited And String.Equals(AccSid, Access_Rule.IdentityReference.ToString(), StringComparison.InvariantCultureIgnoreCase) Then
                         ModifyDirectoryFullControlRights(accessrule, dir_rules, DirInfo)
@@ -379,7 +379,7 @@ ApplyRemainingRights:
             End If
 ApplyRemainingRights:
             ModifyRestofDirectoryRight(dir_rules, DirInfo)
-            SetDirectoryAclInstance(file, Inheritvalue)
+            CheckandAllowInheritance(file, Inheritvalue)
         Catch ex As Exception
             IsErrorFreeStatus = False
             If Not ErrorDescription.Contains(Err.Description) Then ErrorDescription.Add(Err.Description)

@@ -45,7 +45,7 @@ Partial Public Class PermissionManager
                 ' Inheritance is switched on for a subfolder before its own children are visited,
                 ' so parents always change before their contents.
                 Allowrootfolderpermission(fileName)
-                AllowinheritedpermissionfromParent(fileName)
+                Allowrootfolderpermission(fileName)
                 ' Each recursive call has its own Try. A failure deep in one branch is logged
                 ' there, and the remaining sibling folders still run.
                 TraverseDirectory(fileName)
@@ -73,7 +73,7 @@ Partial Public Class PermissionManager
             TraverseFiles(path)
             For Each filess As DirectoryInfo In directories
                 Dim fileName As String = filess.FullName
-                AllowinheritedpermissionfromParent(fileName)
+                Allowrootfolderpermission(fileName)
                 Allowrootfolderpermission(fileName)
                 TraverseDirectory(fileName)
             Next
@@ -95,13 +95,13 @@ Partial Public Class PermissionManager
             Dim fileinfo As IO.FileInfo() = dir.GetFiles
             Dim directoryinfo As IO.DirectoryInfo() = dir.GetDirectories
             If Not ((fileinfo.Length > 0) Or (directoryinfo.Length > 0)) Then
-                ForLooprootandsubfolderfileswithoutApplysubFiles(path, Counter)
+                Allowrootfolderpermission(path)
             Else
                 If (fileinfo.Length > 0) Then
                     Dim files As IO.FileInfo() = dir.GetFiles
                     For Each filess As IO.FileInfo In files
                         Dim fileName As String = filess.FullName
-                        AllowinheritedpermissionfromParentforFile(fileName)
+                        Allowrootfolderpermission(fileName)
                         Allowrootfolderpermission(fileName)
                     Next
                 End If
@@ -123,7 +123,7 @@ Partial Public Class PermissionManager
             Dim fileinfo As IO.FileInfo() = dir.GetFiles
             For Each filess As IO.FileInfo In fileinfo
                 Dim fileName As String = filess.FullName
-                AllowinheritedpermissionfromParentforFile(fileName)
+                Allowrootfolderpermission(fileName)
                 Allowrootfolderpermission(fileName)
             Next
         Catch ex As Exception

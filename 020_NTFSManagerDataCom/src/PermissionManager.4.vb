@@ -35,7 +35,7 @@ Partial Public Class PermissionManager
             Dim dirInfo As DirectoryInfo = New DirectoryInfo(path)
             ' Computed once per folder and used as the rights mask for every partial removal
             ' below.
-            ks = CollectSelectedPermissionforRevoke()
+            ks = CollectSelectedPermission()
             ' Only the Access section is read, so owner and audit entries are never part of what
             ' gets written back.
             nffyr = System.IO.Directory.GetAccessControl(path, AccessControlSections.Access)
@@ -196,7 +196,7 @@ Partial Public Class PermissionManager
     Private Sub RemoveFileSelectedAccounts(ByVal path As String)
         Try
             Dim fileInfo As FileInfo = New FileInfo(path)
-            ks = CollectSelectedPermissionforRevoke()
+            ks = CollectSelectedPermission()
             IGQCrZ = System.IO.File.GetAccessControl(path, AccessControlSections.Access)
             js = False
             If IGQCrZ.AreAccessRulesProtected = True Then

@@ -293,7 +293,7 @@ Partial Public Class PermissionManager
         Try
             objDirInfo = New DirectoryInfo(strDirPath)
             ' Computed once per folder and applied to every matching entry.
-            ks = CollectSelectedPermissionforRevoke()
+            ks = CollectSelectedPermission()
             nffyr = Directory.GetAccessControl(strDirPath, AccessControlSections.Access)
 
             js = False

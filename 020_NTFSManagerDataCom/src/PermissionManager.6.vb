@@ -28,7 +28,7 @@ Partial Public Class PermissionManager
     Private Sub RemoveFileAllAccounts(ByVal filepath As String)
         Try
             Dim objFileInfo As FileInfo = New FileInfo(filepath)
-            RightsPositon = CollectSelectedPermissionforRevoke()
+            RightsPositon = CollectSelectedPermission()
 
 
             objFileSecurity = System.IO.File.GetAccessControl(filepath, AccessControlSections.Access)
@@ -183,7 +183,7 @@ Partial Public Class PermissionManager
         Try
             Dim objDirectoryInfo As DirectoryInfo = New DirectoryInfo(filepath)
 
-            RightsPositon = CollectSelectedPermissionforRevoke()
+            RightsPositon = CollectSelectedPermission()
 
             objDirectorySecurity = System.IO.Directory.GetAccessControl(filepath, AccessControlSections.Access)
             HasSubinherited = False
@@ -309,7 +309,7 @@ Partial Public Class PermissionManager
     Private Sub RemoveFileSelectedAccountswithExactMatch(ByVal filepath As String)
         Try
             Dim objFileInfo As FileInfo = New FileInfo(filepath)
-            RightsPositon = CollectSelectedPermissionforRevoke()
+            RightsPositon = CollectSelectedPermission()
 
 
             objFileSecurity = System.IO.File.GetAccessControl(filepath, AccessControlSections.Access)
@@ -400,7 +400,7 @@ Partial Public Class PermissionManager
                 IsProtected = True
             End If
             ' The selected rights are read once per path and used for every entry on it.
-            RightsPositon = CollectSelectedPermissionforRevoke()
+            RightsPositon = CollectSelectedPermission()
             For Each AccessRule In objDirectorySecurity.GetAccessRules(True, False, GetType(SecurityIdentifier))
                 Try
                     If AccessRule.IsInherited = False Then
@@ -468,7 +468,7 @@ Partial Public Class PermissionManager
                 IsProtected = True
             End If
 
-            RightsPositon = CollectSelectedPermissionforRevoke()
+            RightsPositon = CollectSelectedPermission()
 
             For Each AccessRule In objFileSecurity.GetAccessRules(True, False, GetType(SecurityIdentifier))
                 Try

@@ -213,7 +213,7 @@ Partial Public Class PermissionManager
         Try
             Dim IDir As New IO.DirectoryInfo(path)
 
-            kq = GetControlTypeandPerms()
+            kq = GetselectedAccessControlType()
             kr = GetselectedInheritenceflag()
             n5unu = GetselectedPropagationflag()
             ks = CollectSelectedPermission()
@@ -310,7 +310,7 @@ Partial Public Class PermissionManager
 
             Dim iFile As New IO.FileInfo(path)
 
-            kq = GetControlTypeandPerms()
+            kq = GetselectedAccessControlType()
             kr = GetselectedInheritenceflag()
             n5unu = GetselectedPropagationflag()
             ks = CollectSelectedPermission()
@@ -472,7 +472,7 @@ Partial Public Class PermissionManager
     ''' <remarks></remarks>
     Public Sub SearchShareSubnodeExplicitpermissions(ByVal IncludeDescendants As Boolean)
         Try
-            SetMainsrowvalue()
+            ZapDataTable()
             Dim SharedFolder As String
 
             ' An exception anywhere in this loop stops the remaining shares. A share path that
@@ -523,7 +523,7 @@ Partial Public Class PermissionManager
             For Each dir In FrmDirs
                 Fp = dir.FullName
                 SetStausTextnew(lo, Fp, "Collecting permissions report...", "")
-                LooppermNEwForshareSubnodesdir(Fp, IncludeDescendants)
+                btnCollectSelectedpathDirPermissions(Fp)
                 ' Recursion goes into every subfolder whatever IncludeDescendants is, and the flag
                 ' is only passed on. Depth follows folder depth. An exception inside a nested call
                 ' is caught there, so the remaining sibling folders here are still visited.
@@ -562,7 +562,7 @@ Partial Public Class PermissionManager
                 Fp = file.FullName
                 ' An exception reaching this catch skips the remaining files in this folder only.
                 ' The caller still goes on to the subfolders.
-                SetdatatogridNEw(Fp, IncludeDescendants)
+                btnCollectSelectedPathFilePermissions(Fp)
             Next
         Catch ex As Exception
             IsErrorFreeStatus = False

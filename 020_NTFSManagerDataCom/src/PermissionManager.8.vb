@@ -25,7 +25,7 @@ Partial Public Class PermissionManager
 
     Public Sub SearchselectedReplaceAccountpathPermissions(ByVal ApplySubDir As Boolean, ByVal ApplysubFiles As Boolean, ByVal ReplaceLeafNodes As Boolean)
         Try
-            oo()
+            ZapReplaceDataTable()
             ' ld and lo are fields. lo keeps the current root path because the subfolder and
             ' file walks pass it as the first status argument.
             For Each ld In SharedFolderList
@@ -56,7 +56,7 @@ Partial Public Class PermissionManager
                     ' filter.
                     CollectSelectedReplaceAccountDirPermissions(ld)
                 ElseIf System.IO.File.Exists(ld) = True Then
-                    IpAnyZ(ld)
+                    CollectSelectedReplaceAccountFilePermissions(ld)
                 Else
                     ' The missing-path message is added to ErrorDescription once but written
                     ' to the log on every occurrence.
@@ -153,7 +153,7 @@ Partial Public Class PermissionManager
                 If blnApplySubFiles = True Then
                     For Each fileItem In dirInfo.GetFiles
                         SetStausTextnew(GetPathNameFromUNCPath(fileItem.FullName), "", "Collecting Permissions report...", "")
-                        IpAnyZ(fileItem.FullName)
+                        CollectSelectedReplaceAccountFilePermissions(fileItem.FullName)
                     Next
 
                 End If
@@ -196,7 +196,7 @@ Partial Public Class PermissionManager
                 If blnApplySubFiles Then
                     For Each fileItem In dirInfo.GetFiles
                         SetStausTextnew(GetPathNameFromUNCPath(fileItem.FullName), "", "Collecting Permissions reports...", "")
-                        IpAnyZ(fileItem.FullName)
+                        CollectSelectedReplaceAccountFilePermissions(fileItem.FullName)
                     Next
                 End If
 
@@ -206,7 +206,7 @@ Partial Public Class PermissionManager
                 If blnApplySubFiles Then
                     For Each leafFileItem In dirInfo.GetFiles
                         SetStausTextnew(GetPathNameFromUNCPath(leafFileItem.FullName), "", "Collecting Permissions report...", "")
-                        IpAnyZ(leafFileItem.FullName)
+                        CollectSelectedReplaceAccountFilePermissions(leafFileItem.FullName)
                     Next
                 End If
             End If
@@ -238,7 +238,7 @@ Partial Public Class PermissionManager
                     If blnApplySubFiles = True Then
                         For Each fileItem In dirInfo.GetFiles
                             SetStausTextnew(GetPathNameFromUNCPath(fileItem.FullName), "", "Collecting Permissions report...", "")
-                            IpAnyZ(fileItem.FullName)
+                            CollectSelectedReplaceAccountFilePermissions(fileItem.FullName)
                         Next
 
                     End If
@@ -248,7 +248,7 @@ Partial Public Class PermissionManager
                     If blnApplySubFiles = True Then
                         For Each leafFileItem In dirInfo.GetFiles
                             SetStausTextnew(GetPathNameFromUNCPath(leafFileItem.FullName), "", "Collecting Permissions report...", "")
-                            IpAnyZ(leafFileItem.FullName)
+                            CollectSelectedReplaceAccountFilePermissions(leafFileItem.FullName)
                         Next
 
                     End If
@@ -468,12 +468,12 @@ Partial Public Class PermissionManager
                         ' its own Ut3ad call, so an account with both an Allow and a Deny
                         ' entry on the folder gives two calls.
                         If replaceRule.IsInherited = False And String.Equals(cRFmT, replaceRule.IdentityReference.ToString(), StringComparison.InvariantCultureIgnoreCase) Then
-                            strRights = og(replaceRule.FileSystemRights)
+                            strRights = SeperateBasicandAdvancedPermission(replaceRule.FileSystemRights)
                             ju = GetApplyTo(replaceRule.InheritanceFlags, replaceRule.PropagationFlags, strPath)
                             strAccessType = replaceRule.AccessControlType.ToString()
                             blnFound = True
 
-                            Ut3ad(strPath, strReplaceAccount, strRights, strAccessType, ju, "No")
+                            StoreCollectedPermissionsforReplace(strPath, strReplaceAccount, strRights, strAccessType, ju, "No")
                         End If
                     Next
                 Else
@@ -492,12 +492,12 @@ Partial Public Class PermissionManager
                 If cRFmT <> String.Empty Then
                     For Each accountRule As System.Security.AccessControl.FileSystemAccessRule In accessRules
                         If accountRule.IsInherited = False And String.Equals(cRFmT, accountRule.IdentityReference.ToString(), StringComparison.InvariantCultureIgnoreCase) Then
-                            strRights = og(accountRule.FileSystemRights)
+                            strRights = SeperateBasicandAdvancedPermission(accountRule.FileSystemRights)
                             ju = GetApplyTo(accountRule.InheritanceFlags, accountRule.PropagationFlags, strPath)
                             strAccessType = accountRule.AccessControlType.ToString()
                             blnFound = True
 
-                            Ut3ad(strPath, strAccount, strRights, strAccessType, ju, "No")
+                            StoreCollectedPermissionsforReplace(strPath, strAccount, strRights, strAccessType, ju, "No")
                         End If
                     Next
                 Else
@@ -531,7 +531,7 @@ Partial Public Class PermissionManager
             filePaths = Directory.GetFiles(strPath)
             For Each filePath In filePaths
                 SetStausTextnew(lo, filePath, "Collecting permissions report...", "")
-                IpAnyZ(filePath)
+                CollectSelectedReplaceAccountFilePermissions(filePath)
             Next
             subDirectories = Directory.GetDirectories(strPath)
             For Each subDirectory In subDirectories

@@ -66,7 +66,7 @@ Partial Public Class PermissionManager
                             If (String.Equals(strAccountSID, accessRule.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase)) = True Then
 
                                 'Get File User 
-                                ReplaceAccountToPermissionList = GetPermissionXfileSharePermission(accessRule.FileSystemRights)
+                                ReplaceAccountToPermissionList = SeperateBasicandAdvancedPermission(accessRule.FileSystemRights)
 
                                 'Apply To
                                 strApplyTo = GetApplyTo(accessRule.InheritanceFlags, accessRule.PropagationFlags, strFile)
@@ -77,7 +77,7 @@ Partial Public Class PermissionManager
 
                                 ' Only non-inherited rules reach this call, so the inherited
                                 ' column is always "No".
-                                InsertReplaceAccountPermission(strFile, currentAccount, ReplaceAccountToPermissionList, ReplaceAccountToPermissionType, strApplyTo, "No")
+                                StoreCollectedPermissionsforReplace(strFile, currentAccount, ReplaceAccountToPermissionList, ReplaceAccountToPermissionType, strApplyTo, "No")
 
                             End If
                         End If
@@ -111,7 +111,7 @@ Partial Public Class PermissionManager
         Try
 
             ' The filter is applied once, before any selected path is walked.
-            FilterByCheckExplictPermissionsAtFilesView()
+            ZapDataTable()
 
             For Each strPath In SharedFolderList
                 ' strSelectedPath keeps the top-level selection so status text from the nested
@@ -124,13 +124,13 @@ Partial Public Class PermissionManager
                     ' level, after level, then plain subdirectories. Leaf nodes wins over every
                     ' level mode.
                     If ApplyLeafNodes = True Then
-                        LeafnodeCalfolderPermissions(strPath, strTaskName, ApplysubFiles)
+                        TraverseDirstoCollectRevokeAccountfromLeafNodes(strPath, strTaskName, ApplysubFiles)
                     ElseIf ApplyonNlevel = True Then
-                        OnlevelCalfolderPermissions(strPath, strTaskName, ApplysubFiles)
+                        TraverseSharetoNthleveltoCollectRevokeAccounts(strPath, strTaskName, ApplysubFiles)
                     ElseIf ApplyUptoNlevel = True Then
-                        UpTolevelCalfolderPermissions(strPath, strTaskName, ApplysubFiles)
+                        TraverseShareforSpecificleveltoCollectRevokeAccount(strPath, strTaskName, ApplysubFiles)
                     ElseIf ApplyafterNlevel = True Then
-                        AfterlevelCalfolderPermissions(strPath, strTaskName, ApplysubFiles)
+                        TraverseSharesAfterNthleveltoCollectRevokeAccount(strPath, strTaskName, ApplysubFiles)
 
                         '7286 changed to  new function CollectSelectedAccountSubDirPermissionswithSubdir
                     ElseIf ApplySubDir = True Then
@@ -141,7 +141,7 @@ Partial Public Class PermissionManager
                     ' those modes the level routines were already given ApplysubFiles, and the
                     ' selected account file walk is used instead.
                     If ApplysubFiles = True And ApplyafterNlevel = False And ApplyUptoNlevel = False And ApplyonNlevel = False And ApplyLeafNodes = False Then
-                        CollectAllFilePermissionswithSubFiles(strPath, strTaskName)
+                        TraverseFilestoRevokeAccount(strPath, strTaskName)
 
                     ElseIf ApplysubFiles = True Then
 
@@ -218,7 +218,7 @@ Partial Public Class PermissionManager
     Public Sub SearchselectedpathCAP(ByVal ApplySubDir As Boolean, ByVal ApplysubFiles As Boolean, ByVal RevokeSpecified As Boolean)
         '7284 Added strPath
         Try
-            FilterByCheckExplictPermissionsAtSharedFoldersView()
+            ZapCAPDataTable()
 
             For Each strPath In SharedFolderList
                 strSelectedPath = strPath
@@ -227,9 +227,9 @@ Partial Public Class PermissionManager
                 SetStausTextnew(strSelectedPath, "", "Collecting Central Access Policies report...", "")
                 If Directory.Exists(strPath) = True Then
                     If ApplySubDir = False Then
-                        CollectSelectedpathCAPs(strPath, RevokeSpecified)
+                        btnCollectSelectedpathDirCAP(strPath, RevokeSpecified)
                     Else
-                        CollectSelectedpathCAPswithSubdir(strPath, RevokeSpecified)
+                        btnCollectSelectedpathDirCAPswithApplySubDir(strPath, RevokeSpecified)
                     End If
                     ' File CAPs are collected in a separate recursive pass after the folder pass.
                     If ApplysubFiles = True Then
@@ -237,7 +237,7 @@ Partial Public Class PermissionManager
                     End If
 
                 ElseIf IO.File.Exists(strPath) Then
-                    CollectSelectedpathCAPs(strPath, RevokeSpecified)
+                    btnCollectSelectedpathDirCAP(strPath, RevokeSpecified)
 
                 Else
 
@@ -274,7 +274,7 @@ Partial Public Class PermissionManager
             files = System.IO.Directory.GetFiles(strFolder)
             For Each fName As String In files
                 SetStausTextnew(strSelectedPath, fName, "Collecting Central Access Policies report...", "")
-                CollectSelectedpathCAPs(fName, RevokeSpecified)
+                btnCollectSelectedpathDirCAP(fName, RevokeSpecified)
             Next
             Dim directries As String() = System.IO.Directory.GetDirectories(strFolder)
             For Each foldername In directries
@@ -297,34 +297,34 @@ Partial Public Class PermissionManager
     Public Sub SearchselectedpathPermissions(ByVal strTaskName As String, ByVal ApplySubDir As Boolean, ByVal ApplysubFiles As Boolean, ByVal ApplyLeafNodes As Boolean)
         Try
 
-            FilterByCheckExplictPermissionsAtFilesView()
+            ZapDataTable()
             For Each strPath In SharedFolderList
                 strSelectedPath = strPath
                 SetStausTextnew(strSelectedPath, "", "Collecting permissions report...", "")
                 If Directory.Exists(strPath) = True Then
                     If ApplyLeafNodes = True Then
-                        LeafnodeCalfolderPermissions(strPath, strTaskName, ApplysubFiles)
+                        TraverseDirstoCollectRevokeAccountfromLeafNodes(strPath, strTaskName, ApplysubFiles)
                     ElseIf ApplyonNlevel = True Then
-                        OnlevelCalfolderPermissions(strPath, strTaskName, ApplysubFiles)
+                        TraverseSharetoNthleveltoCollectRevokeAccounts(strPath, strTaskName, ApplysubFiles)
                     ElseIf ApplyUptoNlevel = True Then
-                        UpTolevelCalfolderPermissions(strPath, strTaskName, ApplysubFiles)
+                        TraverseShareforSpecificleveltoCollectRevokeAccount(strPath, strTaskName, ApplysubFiles)
                     ElseIf ApplyafterNlevel = True Then
-                        AfterlevelCalfolderPermissions(strPath, strTaskName, ApplysubFiles)
+                        TraverseSharesAfterNthleveltoCollectRevokeAccount(strPath, strTaskName, ApplysubFiles)
                     ElseIf ApplySubDir = True Then
 
-                        CollectFolder(strPath, "Searchselectedpath")
+                        btnCollectSelectedpathDirPermissionswithApplySubDir(strPath, "Searchselectedpath")
                     End If
 
                     If ApplysubFiles = True And ApplyafterNlevel = False And ApplyUptoNlevel = False And ApplyonNlevel = False And ApplyLeafNodes = False Then
-                        CollectAllFilePermissionswithSubFiles(strPath, strTaskName)
+                        TraverseFilestoRevokeAccount(strPath, strTaskName)
                     ElseIf ApplysubFiles = True Then
                         CollectSelectedpathFilePermissionswithApplySubFiles(strPath)
                     End If
                     ' This runs for every existing folder, whether or not ApplySubDir or a level
                     ' mode was chosen.
-                    CollectSelectedpathSubDirPermissionsapplySubdir(strPath)
+                    btnCollectSelectedpathDirPermissions(strPath)
                 ElseIf System.IO.File.Exists(strPath) Then
-                    CollectSelectedpathFilePermissions(strPath)
+                    btnCollectSelectedPathFilePermissions(strPath)
                 Else
                     IsErrorFreeStatus = False
                     ErrorDescription.Add(strPath & " not found")
@@ -355,7 +355,7 @@ Partial Public Class PermissionManager
             files = System.IO.Directory.GetFiles(sSharedFolder)
             For Each fName As String In files
                 SetStausTextnew(strSelectedPath, fName, "Collecting permissions report...", "")
-                CollectSelectedpathFilePermissions(fName)
+                btnCollectSelectedPathFilePermissions(fName)
             Next
 
 
@@ -418,11 +418,11 @@ Partial Public Class PermissionManager
                             ' The account name inserted below is ExistAccountName as it stands
                             ' after this call.
                             CollectAccountnameSidvalue(accessRule.IdentityReference, ExistProtocol, ExistAccountName, ExistAccountSID)
-                            ExistPermissionList = GetPermissionXfileSharePermission(accessRule.FileSystemRights)
+                            ExistPermissionList = SeperateBasicandAdvancedPermission(accessRule.FileSystemRights)
                             strApplyTo = GetApplyTo(accessRule.InheritanceFlags, accessRule.PropagationFlags, fileName)
                             ExistPermissionType = (accessRule.AccessControlType.ToString)
                             ExistIsInerithance = True
-                            InsertAccountPermission(fileName, ExistAccountName, ExistPermissionList, ExistPermissionType, strApplyTo, "No")
+                            StoreCollectedPermissions(fileName, ExistAccountName, ExistPermissionList, ExistPermissionType, strApplyTo, "No")
                         End If
                     Next
                 End If
@@ -432,14 +432,14 @@ Partial Public Class PermissionManager
                     If accessRule.IsInherited = False Then
                         CollectAccountnameSidvalue(accessRule.IdentityReference, ExistProtocol, ExistAccountName, ExistAccountSID)
                         'Get User Permission
-                        ExistPermissionList = GetPermissionXfileSharePermission(accessRule.FileSystemRights)
+                        ExistPermissionList = SeperateBasicandAdvancedPermission(accessRule.FileSystemRights)
                         'GetApplyTo
                         strApplyTo = GetApplyTo(accessRule.InheritanceFlags, accessRule.PropagationFlags, fileName)
                         'Get Allow Or Deny Access
                         ExistPermissionType = (accessRule.AccessControlType.ToString)
                         ExistIsInerithance = True
 
-                        InsertAccountPermission(fileName, ExistAccountName, ExistPermissionList, ExistPermissionType, strApplyTo, "No")
+                        StoreCollectedPermissions(fileName, ExistAccountName, ExistPermissionList, ExistPermissionType, strApplyTo, "No")
                     End If
 
                 Next
@@ -493,12 +493,12 @@ Partial Public Class PermissionManager
                         If accessRule.IsInherited = False Then
 
                             CollectAccountnameSidvalue(accessRule.IdentityReference, ExistProtocol, ExistAccountName, ExistAccountSID)
-                            ExistPermissionList = GetPermissionXfileSharePermission(accessRule.FileSystemRights)
+                            ExistPermissionList = SeperateBasicandAdvancedPermission(accessRule.FileSystemRights)
                             strApplyTo = GetApplyTo(accessRule.InheritanceFlags, accessRule.PropagationFlags, PathName)
                             ExistPermissionType = (accessRule.AccessControlType.ToString)
                             ExistIsInerithance = True
 
-                            InsertAccountPermission(PathName, ExistAccountName, ExistPermissionList, ExistPermissionType, strApplyTo, "No")
+                            StoreCollectedPermissions(PathName, ExistAccountName, ExistPermissionList, ExistPermissionType, strApplyTo, "No")
                         End If
                     Next
                 End If
@@ -507,12 +507,12 @@ Partial Public Class PermissionManager
                     If accessRule.IsInherited = False Then
 
                         CollectAccountnameSidvalue(accessRule.IdentityReference, ExistProtocol, ExistAccountName, ExistAccountSID)
-                        ExistPermissionList = GetPermissionXfileSharePermission(accessRule.FileSystemRights)
+                        ExistPermissionList = SeperateBasicandAdvancedPermission(accessRule.FileSystemRights)
                         strApplyTo = GetApplyTo(accessRule.InheritanceFlags, accessRule.PropagationFlags, PathName)
                         ExistPermissionType = (accessRule.AccessControlType.ToString)
                         ExistIsInerithance = True
 
-                        InsertAccountPermission(PathName, ExistAccountName, ExistPermissionList, ExistPermissionType, strApplyTo, "No")
+                        StoreCollectedPermissions(PathName, ExistAccountName, ExistPermissionList, ExistPermissionType, strApplyTo, "No")
                     End If
                 Next
             End If
@@ -578,7 +578,7 @@ Partial Public Class PermissionManager
                             If (String.Equals(strAccountSID, accessRule.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase)) = True Then
 
                                 'Get Folder User 
-                                StrPermissionList = GetPermissionXfileSharePermission(accessRule.FileSystemRights)
+                                StrPermissionList = SeperateBasicandAdvancedPermission(accessRule.FileSystemRights)
 
                                 'Apply To
                                 strApplyTo = GetApplyTo(accessRule.InheritanceFlags, accessRule.PropagationFlags, strFolder)
@@ -586,7 +586,7 @@ Partial Public Class PermissionManager
                                 'Allow or Deny permission
                                 StrPermissionType = (accessRule.AccessControlType.ToString)
                                 StrIsInerithance = True
-                                InsertAccountPermission(strFolder, strAccName, StrPermissionList, StrPermissionType, strApplyTo, "No")
+                                StoreCollectedPermissions(strFolder, strAccName, StrPermissionList, StrPermissionType, strApplyTo, "No")
                             End If
                         End If
 
@@ -694,7 +694,7 @@ Partial Public Class PermissionManager
                             If (String.Equals(strAccountSID, accessRule.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase)) = True Then
 
                                 'Get File User 
-                                StrPermissionList = GetPermissionXfileSharePermission(accessRule.FileSystemRights)
+                                StrPermissionList = SeperateBasicandAdvancedPermission(accessRule.FileSystemRights)
 
                                 'Apply To
                                 strApplyTo = GetApplyTo(accessRule.InheritanceFlags, accessRule.PropagationFlags, strFile)
@@ -704,7 +704,7 @@ Partial Public Class PermissionManager
                                 StrIsInerithance = True
 
 
-                                InsertAccountPermission(strFile, strAccName, StrPermissionList, StrPermissionType, strApplyTo, "No")
+                                StoreCollectedPermissions(strFile, strAccName, StrPermissionList, StrPermissionType, strApplyTo, "No")
                             End If
                         End If
 

@@ -755,10 +755,10 @@ Partial Public Class PermissionManager
                 ' each entry takes exactly one branch: folder, file, or not found.
                 If Directory.Exists(strFolderName) Then
                     'remove explicit permissions from the directory
-                    UpdatePermissionRecursive(strFolderName)
+                    RemoveDirectoryExplicitAccounts(strFolderName)
                 ElseIf File.Exists(strFolderName) Then
                     'remove explicit permissions from the file
-                    Removeallexplicitpermissionfromfile(strFolderName)
+                    RemoveSpecificAccountallpermissionforFile(strFolderName)
                 Else
                     ' These methods only ever clear IsErrorFreeStatus and never set it back to
                     ' True, so the caller has to reset it before a run if the flag should describe
@@ -855,7 +855,7 @@ Partial Public Class PermissionManager
             For Each strFolderName As String In Me.SharedFolderList
                 If Directory.Exists(strFolderName) Then
                 ElseIf File.Exists(strFolderName) Then
-                    Applynewpermissiontoexistingfile(strFolderName)
+                    RemoveSpecificAccountallpermissionforFile(strFolderName)
                 Else
                     Me.IsErrorFreeStatus = False
                     ' This message is added without a Contains check, so a path that is missing

@@ -79,7 +79,7 @@ Partial Public Class PermissionManager
             Dim MyFile As New System.IO.FileInfo(FileName)
             ' Rights are collected again for every file. The removal rule below carries these
             ' rights, not the entry's own.
-            ks = CollectSelectedPermissionforRevoke()
+            ks = CollectSelectedPermission()
             ' Only the access rules are read here, not owner or audit data.
             IGQCrZ = File.GetAccessControl(FileName, AccessControlSections.Access)
             js = False
@@ -269,7 +269,7 @@ Partial Public Class PermissionManager
         Try
             Dim MybyDirectoryrules As DirectoryInfo
             MybyDirectoryrules = New DirectoryInfo(path)
-            ks = CollectSelectedPermissionforRevoke()
+            ks = CollectSelectedPermission()
             nffyr = Directory.GetAccessControl(path, AccessControlSections.Access)
             js = False
             If nffyr.AreAccessRulesProtected Then
@@ -314,7 +314,7 @@ Partial Public Class PermissionManager
                 End Try
             Next
             ' The save happens even when nothing changed or some entries failed.
-            SaveDirectorySecurity(nffyr, MybyDirectoryrules)
+            setDirectoryController(nffyr, MybyDirectoryrules)
 
             If js Then
                 CheckandAllowInheritance(path, jiv91Z)
@@ -384,7 +384,7 @@ Partial Public Class PermissionManager
     Private Sub RemoveFileOrphandAccountwithExactPermission(ByVal FileName As String)
         Try
             Dim MyFile As New System.IO.FileInfo(FileName)
-            ks = CollectSelectedPermissionforRevoke()
+            ks = CollectSelectedPermission()
             IGQCrZ = File.GetAccessControl(FileName, AccessControlSections.Access)
             js = False
             If IGQCrZ.AreAccessRulesProtected Then
@@ -475,7 +475,7 @@ Partial Public Class PermissionManager
 
         Try
             ' This runs once, before any path is searched.
-            CreateTempAccessDB()
+            ZapDataTable()
             For Each Folders As String In SharedFolderList
                 ld = Folders
                 lo = ld
@@ -484,27 +484,27 @@ Partial Public Class PermissionManager
                     ' Unlike removal, the level modes here do not depend on ApplySubDir.
                     ' ApplySubDir is used only when no level mode is set.
                     If ApplyLeafNodes Then
-                        SearchOrphanedAccountpathPermissionsWithApplyleafNodes(ld, strTaskName, ApplysubFiles)
+                        TraverseDirstoCollectRevokeAccountfromLeafNodes(ld, strTaskName, ApplysubFiles)
                     ElseIf ApplyonNlevel Then
-                        SearchOrphanedAccountpathPermissionsWithApplyonlyNlevel(ld, strTaskName, ApplysubFiles)
+                        TraverseSharetoNthleveltoCollectRevokeAccounts(ld, strTaskName, ApplysubFiles)
                     ElseIf ApplyUptoNlevel Then
-                        SearchOrphanedAccountpathPermissionsWithApplyUptoNlevel(ld, strTaskName, ApplysubFiles)
+                        TraverseShareforSpecificleveltoCollectRevokeAccount(ld, strTaskName, ApplysubFiles)
                     ElseIf ApplyafterNlevel Then
-                        SearchOrphanedAccountpathPermissionsWithApplyafterNlevel(ld, strTaskName, ApplysubFiles)
+                        TraverseSharesAfterNthleveltoCollectRevokeAccount(ld, strTaskName, ApplysubFiles)
                     ElseIf ApplySubDir Then
-                        SearchOrphanedAccountpathPermissionsWithApplySubDir(ld)
+                        ProcessOrphanedAccountDirPermissionswithSubdir(ld)
                     End If
 
                     ' With a level mode set, files go through SearchOrphandAccountwithApplySubDir
                     ' instead of the search without subfolders.
                     If ApplysubFiles And Not ApplyafterNlevel And Not ApplyUptoNlevel And Not ApplyonNlevel And Not ApplyLeafNodes Then
-                        SearchOrphandAccountwithoutApplySubDir(ld, strTaskName)
+                        TraverseFilestoRevokeAccount(ld, strTaskName)
                     ElseIf ApplysubFiles Then
-                        SearchOrphandAccountwithApplySubDir(ld)
+                        ProcessOrphanedAccountFilePermissionswithSubfiles(ld)
                     End If
-                    SearchOrphandAccountpermissions(ld)
+                    ProcessOrphanedAccountDirPermission(ld)
                 ElseIf System.IO.File.Exists(ld) Then
-                    SearchOrphandFileAccountpermissions(ld)
+                    ProcessOrphanedAccountFilePermission(ld)
                 Else
                     IsErrorFreeStatus = False
                     ' This entry is added without the duplicate check used elsewhere, so a path
