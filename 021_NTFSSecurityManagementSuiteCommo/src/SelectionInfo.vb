@@ -38,33 +38,45 @@ End Class
 
 Public Class PermissionManagerinfo
 
+    ''' <summary>One access entry of a path as the modify forms list it; Index is its place in Shares.</summary>
     Public Structure ShareType
-        Dim Name As String
-        Dim Path As String
-        Dim Type As Integer
-        Dim Remark As String
+        Dim Index As Integer
+        Dim sharepath As String
+        Dim AccountName As String
+        Dim Sidvalue As System.Security.Principal.SecurityIdentifier
+        Dim Permissions As System.Security.AccessControl.FileSystemRights
+        Dim AccessType As Short
+        Dim inheritanceflag As Short
+        Dim Propagationflag As Short
+        Dim Isinherited As Boolean
     End Structure
 
-    ''' <summary>The shares of the computer being enumerated (mGlob.shareEnum); ShareCount counts disk shares (type 0).</summary>
+    ''' <summary>The access entries listed for the selected path (mGlob.shareEnum); ShareCount counts them.</summary>
     Public Structure ShareCollection
         Public Shares() As ShareType
         Public ShareCount As Integer
 
         Public Sub Clear()
             Shares = Nothing
+            ShareCount = 0
         End Sub
 
-        Public Sub Add(Name As String, Path As String, Type As Integer, Remark As String)
+        Public Sub Add(ByVal path As String, ByVal Accountname As String, ByVal permissions As System.Security.AccessControl.FileSystemRights, ByVal AccessType As Short, ByVal inheritanceflag As Short, ByVal propagationflag As Short, ByVal Isinherited As Boolean, ByVal Sid As System.Security.Principal.IdentityReference)
             If Shares Is Nothing Then
                 ReDim Shares(0)
             Else
                 ReDim Preserve Shares(Shares.Length)
             End If
-            Shares(Shares.Length - 1).Name = Name
-            Shares(Shares.Length - 1).Path = Path
-            Shares(Shares.Length - 1).Type = Type
-            Shares(Shares.Length - 1).Remark = Remark
-            If Type = 0 Then ShareCount = ShareCount + 1
+            Shares(Shares.Length - 1).Index = Shares.Length - 1
+            Shares(Shares.Length - 1).sharepath = path
+            Shares(Shares.Length - 1).AccountName = Accountname
+            Shares(Shares.Length - 1).Sidvalue = CType(Sid.Translate(GetType(System.Security.Principal.SecurityIdentifier)), System.Security.Principal.SecurityIdentifier)
+            Shares(Shares.Length - 1).Permissions = permissions
+            Shares(Shares.Length - 1).AccessType = AccessType
+            Shares(Shares.Length - 1).inheritanceflag = inheritanceflag
+            Shares(Shares.Length - 1).Propagationflag = propagationflag
+            Shares(Shares.Length - 1).Isinherited = Isinherited
+            ShareCount = Shares.Length
         End Sub
     End Structure
 
