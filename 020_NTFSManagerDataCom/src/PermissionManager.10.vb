@@ -305,7 +305,7 @@ Partial Public Class PermissionManager
             Dim strCurrentdir As String = String.Empty
             Dim bOpenConnection As Boolean = False
             Dim bOpenRecordset As Boolean = False
-            If ADConnectionManager.BackEndDatabase = EnumBackEndDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' The Access back end uses the PermissionManager.dat file. Any other back end uses
                 ' a connection named after this computer.
                 bOpenConnection = OpenConnection(RecSetEXEC, CurrentPath("PermissionManager.dat", True))
@@ -313,7 +313,7 @@ Partial Public Class PermissionManager
                 bOpenConnection = OpenDBConnectionEx(RecSetEXEC, "NTFSSecurityManager-" & My.Computer.Name)
             End If
             If bOpenConnection = True Then
-                If ADConnectionManager.BackEndDatabase = EnumBackEndDatabase.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' The condition 1=2 matches no rows, so the recordset opens empty with only
                     ' the table's columns. AddNew then appends exactly one row to it.
                     strquery = "SELECT * FROM [tblManagerCAPReports] Where 1=2"
@@ -352,13 +352,13 @@ Partial Public Class PermissionManager
             Dim strCurrentdir As String = String.Empty
             Dim bOpenConnection As Boolean = False
             Dim bOpenRecordset As Boolean = False
-            If ADConnectionManager.BackEndDatabase = EnumBackEndDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 bOpenConnection = OpenConnection(RecSetEXEC, CurrentPath("PermissionManager.dat", True))
             Else
                 bOpenConnection = OpenDBConnectionEx(RecSetEXEC, "NTFSSecurityManager-" & My.Computer.Name)
             End If
             If bOpenConnection = True Then
-                If ADConnectionManager.BackEndDatabase = EnumBackEndDatabase.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     strquery = "SELECT * FROM [tblManagerReports] Where 1=2"
                     bOpenRecordset = OpenRecordSet(recTemp, strquery, RecSetEXEC, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic, CursorLocationEnum.adUseServer)
                 Else
@@ -400,13 +400,13 @@ Partial Public Class PermissionManager
             Dim strCurrentdir As String = String.Empty
             Dim bOpenConnection As Boolean = False
             Dim bOpenRecordset As Boolean = False
-            If ADConnectionManager.BackEndDatabase = EnumBackEndDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 bOpenConnection = OpenConnection(RecSetEXEC, CurrentPath("PermissionManager.dat", True))
             Else
                 bOpenConnection = OpenDBConnectionEx(RecSetEXEC, "NTFSSecurityManager-" & My.Computer.Name)
             End If
             If bOpenConnection = True Then
-                If ADConnectionManager.BackEndDatabase = EnumBackEndDatabase.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     strquery = "SELECT * FROM [tblManagerReports] Where 1=2"
                     bOpenRecordset = OpenRecordSet(recTemp, strquery, RecSetEXEC, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic, CursorLocationEnum.adUseServer)
                 Else

@@ -645,7 +645,7 @@ Partial Public Class PermissionManager
 
             ' The Access back end uses the PermissionManager.dat file that CurrentPath resolves.
             ' Any other back end uses a connection name that includes this computer's name.
-            If ADConnectionManager.BackEndDatabase = EnumBackEndDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Dim sFileName As String = "PermissionManager.dat"
 
                 ConnectionOpened = mGlob.OpenConnection(oDatabase, CurrentPath(sFileName, True))
@@ -683,7 +683,7 @@ Partial Public Class PermissionManager
         Try
             sSQLString = "Delete from " + "[tblManagerReports]"
 
-            If ADConnectionManager.BackEndDatabase = EnumBackEndDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Dim sFileName As String = "PermissionManager.dat"
 
                 ConnectionOpened = mGlob.OpenConnection(oDatabase, CurrentPath(sFileName, True))

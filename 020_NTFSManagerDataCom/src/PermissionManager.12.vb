@@ -27,7 +27,7 @@ Partial Public Class PermissionManager
             lStrSQL = "Delete from [tblManagerReports]"
             ' The Access backend uses a local data file. The other backend opens a connection
             ' keyed to this computer's name.
-            If ADConnectionManager.BackEndDatabase = EnumBackEndDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Dim strPath = "PermissionManager.dat"
                 lBlnRetVal = mGlob.OpenConnection(GobjConn, mGlob.CurrentPath(strPath, True))
                 GobjConn.Execute(lStrSQL)
