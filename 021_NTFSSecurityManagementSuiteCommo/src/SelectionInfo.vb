@@ -38,6 +38,83 @@ End Class
 
 Public Class PermissionManagerinfo
 
+    ' The selection a permission wizard or scheduled task hands to NTFSManagerAnalyser.PermissionAnalyser;
+    ' IsErrorFreeStatus and ErrorDescription come back with the outcome.
+    Public Property SharedFolderList As List(Of String) = New List(Of String)
+    Public Property SharedFolder As String = String.Empty
+    Public Property SharedFolderCounter As String = String.Empty
+    Public Property SourceFolderName As String = String.Empty
+    Public Property SelectedAccounts As List(Of String) = New List(Of String)
+    Public Property SelectedReplaceAccounts As List(Of String) = New List(Of String)
+    Public Property SelectedAccountname As String = String.Empty
+    Public Property SelectedAccountsid As System.Security.Principal.SecurityIdentifier
+    Public Property SelectedAccountIndex As Dictionary(Of Integer, String) = New Dictionary(Of Integer, String)
+    Public Property lstSelectedIndex As List(Of Integer) = New List(Of Integer)
+    Public Property OrphanedSID As List(Of String) = New List(Of String)
+    Public Property SelectedOptions As List(Of String) = New List(Of String)
+    Public Property SelectedAceTypes As String = String.Empty
+    Public Property SelectedAceTypeList As List(Of String) = New List(Of String)
+    Public Property SelectedApplyonto As String = String.Empty
+    Public Property ApplyPermissions As List(Of String) = New List(Of String)
+    Public Property Allowpermissions As System.Security.AccessControl.FileSystemRights
+    Public Property Denypermissions As System.Security.AccessControl.FileSystemRights
+    Public Property Inheritenceflag As Short
+    Public Property Propagationflag As Short
+    Public Property inheritanceoptions As Integer
+    Public Property ApplyImmediate As Boolean
+    Public Property ApplySubDirs As Boolean
+    Public Property ApplySubFiles As Boolean
+    Public Property ApplyLeafNodes As Boolean
+    Public Property ApplyonNlevel As Boolean
+    Public Property ApplyUptoNlevel As Boolean
+    Public Property ApplyafterNlevel As Boolean
+    Public Property IncludeLevels As Boolean
+    Public Property Subfolderlevel As Integer
+    Public Property SearchStartStringList As List(Of String) = New List(Of String)
+    Public Property SearchEndStringList As List(Of String) = New List(Of String)
+    Public Property SearchReportName As String = String.Empty
+    Public Property ResetAllPermissions As Boolean
+    Public Property AddwithExistAccPermissions As Boolean
+    Public Property ResetExistAccPermissions As Boolean
+    Public Property RemoveChildExplicity As Boolean
+    Public Property IncludeDescendants As Boolean
+    Public Property AllowInheritance As Boolean
+    Public Property CopyInheritance As Boolean
+    Public Property RemoveInheritance As Boolean
+    Public Property RemoveAllAccount As Boolean
+    Public Property RemoveSelectedAccount As Boolean
+    Public Property RemoveOrphanedAccount As Boolean
+    Public Property RemoveallPermissionsEntry As Boolean
+    Public Property RemoveselectedPermissionsEntry As Boolean
+    Public Property RemoveoptionAllAccount As Boolean
+    Public Property RemoveoptionselectedAccount As Boolean
+    Public Property ExactMatch As Boolean
+    Public Property ReplaceExistPermissions As Boolean
+    Public Property ReplaceNewPermissions As Boolean
+    Public Property ReplaceLeafNodes As Boolean
+    Public Property ReplaceonNlevel As Boolean
+    Public Property ReplaceUptoNlevel As Boolean
+    Public Property ReplaceafterNlevel As Boolean
+    Public Property ReplacePermissionsReport As Boolean
+    Public Property ReplacePermissionsEntries As Dictionary(Of List(Of String), List(Of String)) = New Dictionary(Of List(Of String), List(Of String))
+    Public Property RevokeCAP As Boolean
+    Public Property RevokeSpecifiedCAP As Boolean
+    Public Property PolicyName As String = String.Empty
+    Public Property PolicySid As String = String.Empty
+    Public Property Basicpermission As Boolean
+    Public Property SpecialAllowper As Boolean
+    Public Property SpecialDenyper As Boolean
+    Public Property IslocalDrive As Boolean
+    Public Property Count As List(Of String) = New List(Of String)
+    Public Property CopyPermission As System.Windows.Forms.ListView
+    Public Property Flaglist As System.Windows.Forms.ListView
+    Public Property SID As System.Windows.Forms.ListView
+    Public Property Rights As System.Windows.Forms.ListView
+    Public Property ApplyOnTo As System.Windows.Forms.ListView
+    Public Property SelectedACE As System.Windows.Forms.ListView
+    Public Property IsErrorFreeStatus As Boolean = True
+    Public Property ErrorDescription As List(Of String) = New List(Of String)
+
     ''' <summary>One access entry of a path as the modify forms list it; Index is its place in Shares.</summary>
     Public Structure ShareType
         Dim Index As Integer
