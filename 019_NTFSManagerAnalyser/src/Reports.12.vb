@@ -8,9 +8,7 @@ Imports NTFSManagerDataComX64
 #End If
 Partial Public Class Reports
     'Folder Permissions
-    Dim yqOS1 As DataHandler
     Private ek As System.Windows.Forms.TextBox
-    Private p10BaZ As ConnectionManager
 #Region "Search Folder Permission report Using builtin report aceess control"
     'Search Folder or File Permission
     Private Sub SearchSharedFolderPermissions(ByRef StrReportName As String, ByRef IsBuiltinReport As Integer, ByRef IsBackend As Boolean, ByRef ObjectStatus As ObjectTypeEnum, Optional ByRef FolderNames As Object = Nothing, Optional ByRef strQuery As String = Nothing)

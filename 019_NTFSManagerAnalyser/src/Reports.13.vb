@@ -373,7 +373,7 @@ ErrorHandler:
     ''' [Permissions] and strParamName is ignored. For example, path "Share1" with the default
     ''' column gives ([Permissions] Not like %Share1%), with the pattern wrapped by GCommon.Quotes.
     ''' </summary>
-    Private Function GetUNCFolderPathNameSQLCondition(ByVal strPathName As String, Optional ByVal strParamName As String = "[Permissions]") As String
+    Private Function GetUNCFolderPathNameSQLExclusionCondition(ByVal strPathName As String, Optional ByVal strParamName As String = "[Permissions]") As String
         On Error GoTo ErrorHandler
         Dim strTempSQL As String = Nothing
 
@@ -386,11 +386,11 @@ ErrorHandler:
         End If
 
 ErrorHandler_Exit:
-        GetUNCFolderPathNameSQLCondition = strTempSQL
+        GetUNCFolderPathNameSQLExclusionCondition = strTempSQL
         Exit Function
 
 ErrorHandler:
-        WriteToLog(Err.Number, Err.Description, "Reports", "GetUNCFolderPathNameSQLCondition")
+        WriteToLog(Err.Number, Err.Description, "Reports", "GetUNCFolderPathNameSQLExclusionCondition")
         strTempSQL = Nothing
         Resume ErrorHandler_Exit
     End Function
