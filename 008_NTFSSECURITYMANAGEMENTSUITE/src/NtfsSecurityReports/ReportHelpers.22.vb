@@ -183,9 +183,9 @@ L0:
         ' Domains are enumerated only when no domain profile is set; otherwise only the root node
         ' is added.
         If String.IsNullOrEmpty(DomainProfileName) Then
-            If ADConnectionManager.EnumerationMode = ActiveDirectoryModes.ADSI Then
+            If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                 LoadDomainNodes(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
-            ElseIf ADConnectionManager.EnumerationMode = ActiveDirectoryModes.Net_enum Then
+            ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
                 ADConnectionManager.GetADDomainsEX(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
             End If
         End If
@@ -210,9 +210,9 @@ L0:
         ATTreeView.Refresh()
         LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
         Processing = True
-        If ADConnectionManager.EnumerationMode = ActiveDirectoryModes.ADSI Then
+        If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
             PopulateDomainNodes(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-        ElseIf ADConnectionManager.EnumerationMode = ActiveDirectoryModes.Net_enum Then
+        ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
             strItem = String.Empty
             ' The domain comes from the node only when a root is shown and a node is given;
             ' otherwise the caller-supplied name is used.

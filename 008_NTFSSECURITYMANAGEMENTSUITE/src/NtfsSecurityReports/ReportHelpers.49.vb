@@ -30,7 +30,7 @@ Partial Module ReportHelpers
             Else
                 LStrDomain = AStr_DomainName
             End If
-            If ADConnectionManager.BackEndDatabase = eMDBBackEnd Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 LMainConn = CreateObject("ADODB.Connection")
                 LRecSet = CreateObject("ADODB.Recordset")
                 LBlnExist = OpenConnection(LMainConn, mGlob.CurrentPath("NTFSSAMain.lst", True))
@@ -38,7 +38,7 @@ Partial Module ReportHelpers
                 LBlnExist = OpenDBConnectionEx(LMainConn, ADConnectionManager.GetSQLDBName)
             End If
             If LBlnExist = True Then
-                If ADConnectionManager.BackEndDatabase = eMDBBackEnd Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Doubling single quotes keeps the domain name inside the SQL literal; for
                     ' example, a'b becomes a''b.
                     LBlnOpen = OpenRecordSet(LRecSet, "Select * from tblADServers where [Domain Name]='" & Replace(LStrDomain, "'", "''") & "' and [Server Type]='DC'", LMainConn, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
@@ -69,13 +69,13 @@ Partial Module ReportHelpers
                         End If
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = eMDBBackEnd Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(LRecSet, True)
                 Else
                     CloseRecordsetEx(LRecSet)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = eMDBBackEnd Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(LMainConn)
             Else
                 CloseDBConnectionEx(LMainConn)
@@ -114,22 +114,22 @@ Partial Module ReportHelpers
         ' The result is set to True before any work and never changes, so callers get True even
         ' after the early exit or a logged error.
         GetComputersInDomainComboOnlyWorkStations = True
-        If ADConnectionManager.BackEndDatabase = eMDBBackEnd Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             LSqlString = NTFS_MDB_COMPUTER_QUERY
-        ElseIf ADConnectionManager.BackEndDatabase = eSQLBackEnd Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             LSqlString = "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblServers]"
         End If
         ' Enumeration runs only when no server rows of any type exist for the domain. A domain
         ' that already has rows is never enumerated again here, even if none of them is a
         ' 'Member'.
-        If HasData(LSqlString & " where [Domain Name]='" & Replace(LStrDomain, "'", "''") & "'", IIf(ADConnectionManager.BackEndDatabase = eMDBBackEnd, mGlob.CurrentPath("NTFSSAMain.lst", True), ADConnectionManager.GetSQLDBName())) = False Then
+        If HasData(LSqlString & " where [Domain Name]='" & Replace(LStrDomain, "'", "''") & "'", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath("NTFSSAMain.lst", True), ADConnectionManager.GetSQLDBName())) = False Then
             LObjARKInfo = CreateObject("NTFSSecSuiteSupport.ARKInfo")
 
             LObjARKInfo.ErrorLogFileName = mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
 
-            If ADConnectionManager.BackEndDatabase = eMDBBackEnd Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 LObjARKInfo.IsMDB = True
-            ElseIf ADConnectionManager.BackEndDatabase = eSQLBackEnd Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 LObjARKInfo.IsMDB = False
                 ' The 1=2 filter matches no rows, so this opens the servers table with no data. If
                 ' it cannot be opened, the function returns without enumerating or filling the
@@ -140,7 +140,7 @@ Partial Module ReportHelpers
                 LObjARKInfo.rsSQLConnct = LrsSQLConnct
             End If
             LObjARKInfo.GetComputersInDomain(LStrDomain, mGlob.CurrentPath("NTFSSAMain.lst", True), 0)
-            If ADConnectionManager.BackEndDatabase = eSQLBackEnd Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 CloseRecordsetEx(LrsSQLConnct)
                 CloseDBConnectionEx(LconnSQLConnct)
             End If
@@ -148,12 +148,12 @@ Partial Module ReportHelpers
         End If
         ' The read happens after the enumeration block, so rows stored by that block are read in
         ' this same call.
-        If ADConnectionManager.BackEndDatabase = eMDBBackEnd Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             LMainConn = CreateObject("ADODB.Connection")
             LRecSet = CreateObject("ADODB.Recordset")
             OpenConnection(LMainConn, mGlob.CurrentPath("NTFSSAMain.lst", True))
             OpenRecordSet(LRecSet, "Select * from tblServers where [Domain Name]='" & Replace(LStrDomain, "'", "''") & "' and [Server Type]='Member'", LMainConn, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
-        ElseIf ADConnectionManager.BackEndDatabase = eSQLBackEnd Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ' If the SQL connection fails, LRecSet stays Nothing. The EOF test below then raises
             ' an error, which is logged, and the exit block still runs.
             If OpenDBConnectionEx(LMainConn, ADConnectionManager.GetSQLDBName()) = True Then
@@ -183,7 +183,7 @@ Partial Module ReportHelpers
 ' Both normal completion and the error handler reach this label through Resume, so the recordset
 ' and connection are closed on every path.
 Exit_GetComputersInDomain_OnlyWorkStations:
-        If ADConnectionManager.BackEndDatabase = eMDBBackEnd Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(LRecSet, True)
             CloseConnection(LMainConn)
         Else
@@ -216,7 +216,7 @@ Err_GetComputersInDomain_OnlyWorkStations:
             Dim LStrSourceTable As String = String.Empty
             ' SQL table names carry a "MainDB" infix before the table name, matching names such as
             ' MainDBtblServers. MDB table names have no infix.
-            If ADConnectionManager.BackEndDatabase = eSQLBackEnd Then LStrSourceTable = "MainDB"
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then LStrSourceTable = "MainDB"
             Dim LBlnIsLocalBinding As Boolean
             Dim LStrServerEnumUserName As String
             Dim LStrServerEnumPassword As String
@@ -237,7 +237,7 @@ Err_GetComputersInDomain_OnlyWorkStations:
             Else
                 ' When binding options cannot be obtained, the domain's stored tblADServers rows
                 ' are deleted before the list is built.
-                If ADConnectionManager.BackEndDatabase = eMDBBackEnd Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     DeleteTableRows("tblADServers", mGlob.CurrentPath("NTFSSAMain.lst", True), "[Domain Name]=" & Quotes(LStrDomain))
                 Else
                     ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & LStrSourceTable & "tblADServers]", ADConnectionManager.GetSQLDBName, "[Domain Name]=" & Quotes(LStrDomain))
