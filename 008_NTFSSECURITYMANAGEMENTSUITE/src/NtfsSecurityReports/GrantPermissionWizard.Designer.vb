@@ -2301,5 +2301,67 @@ Partial Friend Class GrantPermissionWizard
 
     End Sub
 
+    Friend WithEvents lblExample As System.Windows.Forms.Label
+    Friend WithEvents grdFolders As System.Windows.Forms.DataGridView
+    Friend WithEvents AddServer As System.Windows.Forms.Button
+    Friend WithEvents lblExampleAccounts As System.Windows.Forms.Label
+    Friend WithEvents grdSelectedAccounts As System.Windows.Forms.DataGridView
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents Label23 As System.Windows.Forms.Label
+    Friend WithEvents lblReportType As System.Windows.Forms.Label
+    Friend WithEvents Label24 As System.Windows.Forms.Label
+    Friend WithEvents Label25 As System.Windows.Forms.Label
+    Friend WithEvents lblTaskName As System.Windows.Forms.Label
+    Friend WithEvents lblRunAs As System.Windows.Forms.Label
+    Friend WithEvents pnlReportName As System.Windows.Forms.Panel
+    Friend WithEvents btnSavetemplate As System.Windows.Forms.Button
+    Friend WithEvents lblSelected As System.Windows.Forms.Label
+    Friend WithEvents btnScheduleInfo As System.Windows.Forms.Button
+    Friend WithEvents btnRunnowInfo As System.Windows.Forms.Button
+    Friend WithEvents rdobtnGrantnow As System.Windows.Forms.RadioButton
+    Friend WithEvents rdobtnSchedulelater As System.Windows.Forms.RadioButton
+    Friend WithEvents grpSchedulelater As System.Windows.Forms.GroupBox
+    Friend WithEvents FrmScheduleInfo3 As System.Windows.Forms.GroupBox
+    Friend WithEvents DtpOnce As System.Windows.Forms.DateTimePicker
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents FrmScheduleInfo0 As System.Windows.Forms.GroupBox
+    Friend WithEvents UDDay As System.Windows.Forms.NumericUpDown
+    Friend WithEvents lblEvery As System.Windows.Forms.Label
+    Friend WithEvents lblDays As System.Windows.Forms.Label
+    Friend WithEvents FrmScheduleInfo1 As System.Windows.Forms.GroupBox
+    Friend WithEvents UDWeek As System.Windows.Forms.NumericUpDown
+    Friend WithEvents chkday1 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkday2 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkday3 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkday4 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkday5 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkday6 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkday0 As System.Windows.Forms.CheckBox
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents FrmScheduleInfo4 As System.Windows.Forms.GroupBox
+    Friend WithEvents UDMin As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents FrmScheduleInfo2 As System.Windows.Forms.GroupBox
+    Friend WithEvents UDMonthDay As System.Windows.Forms.NumericUpDown
+    Friend WithEvents cmdMonths As System.Windows.Forms.Button
+    Friend WithEvents OptDay As System.Windows.Forms.RadioButton
+    Friend WithEvents OptThe As System.Windows.Forms.RadioButton
+    Friend WithEvents cboWeek As System.Windows.Forms.ComboBox
+    Friend WithEvents cboday As System.Windows.Forms.ComboBox
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents Frame10 As System.Windows.Forms.GroupBox
+    Friend WithEvents TxtTaskName As System.Windows.Forms.TextBox
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents dtpStartTime As System.Windows.Forms.DateTimePicker
+    Friend WithEvents cmdAdvanced As System.Windows.Forms.Button
+    Friend WithEvents cmdSetpassword As System.Windows.Forms.Button
+    Friend WithEvents txtRunas As System.Windows.Forms.TextBox
+    Friend WithEvents cboScheduleTask As System.Windows.Forms.ComboBox
+    Friend WithEvents lblStartTime As System.Windows.Forms.Label
+    Friend WithEvents Label26 As System.Windows.Forms.Label
+    Friend WithEvents lblScheduledTask As System.Windows.Forms.Label
 End Class
 End Namespace
