@@ -37,13 +37,13 @@ Partial Module ReportHelpers
         ' The stored-data check runs only when no dialog was requested and the tab is one of these
         ' five. For a tree node with an error icon it is skipped and ShowDialog stays False.
         If ShowDialog = False And (gid.GStr_Tab = "Resources-Folders" Or gid.GStr_Tab = "Resources-Files" Or gid.GStr_Tab = "Domains-Summary" Or gid.GStr_Tab = "Domains-Shares" Or gid.GStr_Tab = "Domains-Applications") Then
-            If Not (My.Forms.MainForm.ActiveMdiChild.tvwEnterprise.SelectedNode.ImageKey = "domainerror" Or My.Forms.MainForm.ActiveMdiChild.tvwEnterprise.SelectedNode.ImageKey = "computererror") Then
+            If Not (CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise.SelectedNode.ImageKey = "domainerror" Or CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise.SelectedNode.ImageKey = "computererror") Then
                 If gid.GStr_Tab = "Resources-Folders" Then
                     Dim SQLStr1 As String = String.Empty
                     Dim SQLStr2 As String = String.Empty
                     'Set GObj_DataHandler....
 
-                    SetDomain_Host(My.Forms.MainForm.ActiveMdiChild.tvwEnterprise, gid.GStr_Resource)
+                    SetDomain_Host(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise, gid.GStr_Resource)
                     If ADConnectionManager.BackEndDatabase = 0 Then
                         ' For resource reports Src is the host with a leading \\, e.g. host SRV1
                         ' gives Src='\\SRV1'. Domain reports match on the bare domain name.
@@ -69,7 +69,7 @@ Partial Module ReportHelpers
                     Dim SQLStr2 As String = String.Empty
                     'Set GObj_DataHandler....
 
-                    SetDomain_Host(My.Forms.MainForm.ActiveMdiChild.tvwEnterprise, gid.GStr_Resource)
+                    SetDomain_Host(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise, gid.GStr_Resource)
                     If ADConnectionManager.BackEndDatabase = 0 Then
                         SQLStr1 = "Select ReportStatus from tblStatus Where Src=" & Quotes("\\" & gid.GStr_Host) & " And ReportName = " & Quotes("Files")
                         SQLStr2 = "Select ReportStatus,ReportDate from tblStatus Where Src=" & Quotes("\\" & gid.GStr_Host) & " And ReportName = " & Quotes("Files")
@@ -92,7 +92,7 @@ Partial Module ReportHelpers
                     Dim SQLStr2 As String
                     'Set GObj_DataHandler....
 
-                    SetDomain_Host(My.Forms.MainForm.ActiveMdiChild.tvwEnterprise, gid.GStr_Resource)
+                    SetDomain_Host(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise, gid.GStr_Resource)
                     ' The report name is the text after the dash, e.g. Domains-Shares gives
                     ' Shares.
                     TmpStrMe = Mid$(gid.GStr_Tab, InStr(gid.GStr_Tab, "-") + 1)
@@ -120,7 +120,7 @@ Partial Module ReportHelpers
                     Dim DBN As String
                     'Set GObj_DataHandler....
 
-                    SetDomain_Host(My.Forms.MainForm.ActiveMdiChild.tvwEnterprise, gid.GStr_Resource)
+                    SetDomain_Host(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise, gid.GStr_Resource)
                     TmpStrMe = Mid$(gid.GStr_Tab, InStr(gid.GStr_Tab, "-") + 1)
                     SQLStr1 = "Select ReportStatus from [tblStatus] Where Src=" & Quotes(gid.GStr_Domain) & " And ReportName = " & Quotes(TmpStrMe)
                     DBN = IIf(ADConnectionManager.BackEndDatabase = 0, gid.DbName(gid.GStr_Resource), gid.SingleSQLDbName(gid.GStr_Resource))
@@ -169,7 +169,7 @@ Partial Module ReportHelpers
         ElseIf gid.GStr_Resource = "EnvironmentInfos" And ShowDialog = True Then
         End If
         ' Labels the node Server when it shows the greencomputer icon, otherwise Domain.
-        My.Forms.MainForm.msg.Text = "Collecting data for '" & My.Forms.MainForm.ActiveMdiChild.tvwEnterprise.SelectedNode.Text & "'" & IIf(My.Forms.MainForm.ActiveMdiChild.tvwEnterprise.SelectedNode.ImageKey = "greencomputer", " Server", " Domain") & "...     "
+        My.Forms.MainForm.msg.Text = "Collecting data for '" & CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise.SelectedNode.Text & "'" & IIf(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise.SelectedNode.ImageKey = "greencomputer", " Server", " Domain") & "...     "
         LockWindowUpdate(gid.GFrm.Handle.ToInt32)
         Cursor.Current = Cursors.WaitCursor
         Dim val_fin As Boolean = False
@@ -187,7 +187,7 @@ Partial Module ReportHelpers
             gid.GFrm.Tag = Replace(gid.GFrm.Tag, "V", "", 1, , vbBinaryCompare)
             gid.GFrm.Tag = Replace(gid.GFrm.Tag, "F", "", 1, , vbBinaryCompare)
             ARKObject = CreateObjectForARKManager(TName)
-            SetDomain_Host(My.Forms.MainForm.ActiveMdiChild.tvwEnterprise, gid.GStr_Resource)
+            SetDomain_Host(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise, gid.GStr_Resource)
             If ADConnectionManager.BackEndDatabase = 1 Then
                 ' The timestamp must be set on the handler before the handler is handed to the
                 ' collector on the next lines.
