@@ -128,7 +128,7 @@ Namespace NtfsSecurityReports
                             strDatabase = "SQL"
                             ' A schema is only requested when all SQL data sits in a single
                             ' database.
-                            If ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.SingleDatabase Then
+                            If ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.SingleDB Then
                                 blnCreateSchema = True
                             Else
                                 blnCreateSchema = False

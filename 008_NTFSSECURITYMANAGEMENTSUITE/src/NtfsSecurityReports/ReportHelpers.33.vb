@@ -86,7 +86,7 @@ Partial Module ReportHelpers
             ' Windows authentication is stored as True.
             CheckandCreateDatabaseSettings(IO.Path.Combine(CurrentPath("Settings"), "SQLServerDetails.xml"), _
                                            IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, MDB_DATABASE, SQL_DATABASE), _
-                                           IIf(ADConnectionManager.CurrentAuthMode = AuthMode.Windows, True, False), _
+                                           IIf(ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication, True, False), _
                                            ADConnectionManager.SQLServerName, _
                                            ADConnectionManager.SQLServerUserName, _
                                            ADConnectionManager.EnumerationMode, _
@@ -404,9 +404,9 @@ Partial Module ReportHelpers
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' An auth mode that is neither value leaves the connection string empty, and Open
                 ' then throws, which returns False.
-                If ADConnectionManager.CurrentAuthMode = AuthMode.SQLServer Then
+                If ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.SQLAuthentication Then
                     strSqlConnectionstring = "Data Source=" & ADConnectionManager.SQLServerName & ";Initial Catalog=" & strDatabaseName & ";User ID=" & ADConnectionManager.SQLServerUserName & ";Password=" & ADConnectionManager.SQLServerUserPassword
-                ElseIf ADConnectionManager.CurrentAuthMode = AuthMode.Windows Then
+                ElseIf ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication Then
                     strSqlConnectionstring = "Data Source=" & ADConnectionManager.SQLServerName & ";Initial Catalog=" & strDatabaseName & ";Integrated Security=SSPI"
 
                 End If

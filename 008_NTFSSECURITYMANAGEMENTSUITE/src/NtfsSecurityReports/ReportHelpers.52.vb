@@ -219,7 +219,7 @@ ErrorHandler:
             ' connection values, so FindDatabase always has a file to read.
             If IO.File.Exists(IO.Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml")) = False Then
                 ' CurrentAuthMode 0 is written as Windows authentication.
-                mGlob.CheckandCreateDatabaseSettings(IO.Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml"), MDB_DATABASE, CBool(IIf(ADConnectionManager.CurrentAuthMode = 0, True, False)), ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, ADConnectionManager.EnumerationMode, CUInt(ADConnectionManager.SQLDatabaseCreation), ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, CStr(IIf(ADConnectionManager.DisplayModules = DisplayEnum.ShowAll, "ShowAll", "LicensedOnly")), ADConnectionManager.IsADDomainControllers, ADConnectionManager.IsADServers, ADConnectionManager.IsADWorkstations, False)
+                mGlob.CheckandCreateDatabaseSettings(IO.Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml"), MDB_DATABASE, CBool(IIf(ADConnectionManager.CurrentAuthMode = 0, True, False)), ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, ADConnectionManager.EnumerationMode, CUInt(ADConnectionManager.SQLDatabaseCreation), ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, CStr(IIf(ADConnectionManager.DisplayModules = mGlob.ModulesToDisplay.ShowAll, "ShowAll", "LicensedOnly")), ADConnectionManager.IsADDomainControllers, ADConnectionManager.IsADServers, ADConnectionManager.IsADWorkstations, False)
             End If
 
             isWindowsAuth = False
@@ -236,18 +236,18 @@ ErrorHandler:
             End Select
 
             If isNewDB = True Then
-                ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.xCreate_New_Database
+                ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.REQUIRED_CREATION
             Else
-                ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.xSelect_Existing_Database
+                ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.ALREADY_EXISTS
             End If
 
             If isWindowsAuth = False Then
-                ADConnectionManager.CurrentAuthMode = Security.AuthMode.xSQLServer_Authentication
+                ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.SQLAuthentication
                 ' The password is loaded from the stored profile only for SQL Server
                 ' authentication.
                 ADConnectionManager.SQLServerUserPassword = ProfileManagment.GetPasswordForProfile(ADConnectionManager.SQLServerUserName)
             Else
-                ADConnectionManager.CurrentAuthMode = Security.AuthMode.xNTFSSecurity_Authentication
+                ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication
             End If
         Catch ex As Exception
             ' Exceptions are only logged. Settings assigned before the failure keep their new
@@ -262,14 +262,14 @@ ErrorHandler:
     Public Sub SetConfigOptions(ByVal strdatabase As String)
         Try
             If IO.File.Exists(IO.Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml")) = False Then
-                mGlob.CheckandCreateDatabaseSettings(IO.Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml"), MDB_DATABASE, CBool(IIf(ADConnectionManager.CurrentAuthMode = 0, True, False)), ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, ADConnectionManager.EnumerationMode, CUInt(ADConnectionManager.SQLDatabaseCreation), ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, CStr(IIf(ADConnectionManager.DisplayModules = DisplayEnum.ShowAll, "ShowAll", "LicensedOnly")), ADConnectionManager.IsADDomainControllers, ADConnectionManager.IsADServers, ADConnectionManager.IsADWorkstations, False)
+                mGlob.CheckandCreateDatabaseSettings(IO.Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml"), MDB_DATABASE, CBool(IIf(ADConnectionManager.CurrentAuthMode = 0, True, False)), ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, ADConnectionManager.EnumerationMode, CUInt(ADConnectionManager.SQLDatabaseCreation), ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, CStr(IIf(ADConnectionManager.DisplayModules = mGlob.ModulesToDisplay.ShowAll, "ShowAll", "LicensedOnly")), ADConnectionManager.IsADDomainControllers, ADConnectionManager.IsADServers, ADConnectionManager.IsADWorkstations, False)
                 ' When no file exists yet, it is created with the MDB type and strdatabase is not
                 ' written on this call.
                 Exit Sub
             End If
             ' An existing file is rewritten with strdatabase and the current values held in
             ' ADConnectionManager.
-            mGlob.CheckandCreateDatabaseSettings(IO.Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml"), strdatabase, CBool(IIf(ADConnectionManager.CurrentAuthMode = 0, True, False)), ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, ADConnectionManager.EnumerationMode, CUInt(ADConnectionManager.SQLDatabaseCreation), ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, CStr(IIf(ADConnectionManager.DisplayModules = DisplayEnum.ShowAll, "ShowAll", "LicensedOnly")), ADConnectionManager.IsADDomainControllers, ADConnectionManager.IsADServers, ADConnectionManager.IsADWorkstations, False)
+            mGlob.CheckandCreateDatabaseSettings(IO.Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml"), strdatabase, CBool(IIf(ADConnectionManager.CurrentAuthMode = 0, True, False)), ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, ADConnectionManager.EnumerationMode, CUInt(ADConnectionManager.SQLDatabaseCreation), ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, CStr(IIf(ADConnectionManager.DisplayModules = mGlob.ModulesToDisplay.ShowAll, "ShowAll", "LicensedOnly")), ADConnectionManager.IsADDomainControllers, ADConnectionManager.IsADServers, ADConnectionManager.IsADWorkstations, False)
 
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "SetConfigOptions")

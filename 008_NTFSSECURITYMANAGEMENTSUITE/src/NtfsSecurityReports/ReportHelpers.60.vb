@@ -36,9 +36,9 @@ Partial Module ReportHelpers
         ' From here the result stays True, even when a later step fails and control passes through
         ' L1, or when the SQL recordset cannot be opened below.
         GetComputersInDomainForEnterPrise = True
-        If ADConnectionManager.BackEndDatabase = Common.DataBaseType.MDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strSQLQuery = NTFS_MDB_COMPUTER_QUERY
-        ElseIf ADConnectionManager.BackEndDatabase = Common.DataBaseType.SQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strSQLQuery = "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblServers]"
         End If
         ' Single quotes are doubled so the domain name cannot end the SQL string literal early; a
@@ -47,12 +47,12 @@ Partial Module ReportHelpers
         ' When the table has no rows for this domain, the scanner enumerates its computers first,
         ' so the read below has data. IIf evaluates both branches, so CurrentPath and GetSQLDBName
         ' are both called in either mode.
-        If Not HasData(ANewQuery, IIf(ADConnectionManager.BackEndDatabase = Common.DataBaseType.MDB, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAMain.lst", True), ADConnectionManager.GetSQLDBName())) Then
+        If Not HasData(ANewQuery, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAMain.lst", True), ADConnectionManager.GetSQLDBName())) Then
             ObjComputers = CreateObject("NTFSSecSuiteSupport.ARKInfo")
             ObjComputers.ErrorLogFileName = NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
-            If ADConnectionManager.BackEndDatabase = Common.DataBaseType.MDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ObjComputers.IsMDB = True
-            ElseIf ADConnectionManager.BackEndDatabase = Common.DataBaseType.SQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ObjComputers.IsMDB = False
                 ' "where 1=2" returns no rows. It only opens a recordset over the servers table,
                 ' which is handed to the scanner. If it fails, the function exits with True and
@@ -65,7 +65,7 @@ Partial Module ReportHelpers
             End If
             ' The MDB file path is passed in SQL mode as well.
             ObjComputers.GetComputersInDomain(AStr_Domain, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAMain.lst", True), 0)
-            If ADConnectionManager.BackEndDatabase = Common.DataBaseType.SQL Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' Only SQL mode opened a connection for the scanner, so only SQL mode closes one
                 ' here.
                 CloseRecordsetEx(objSQLRS)
@@ -74,12 +74,12 @@ Partial Module ReportHelpers
             ObjComputers = Nothing
         End If
 
-        If ADConnectionManager.BackEndDatabase = Common.DataBaseType.MDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ObjConnection_Renamed = CreateObject("ADODB.Connection")
             ObjRecordSet_Renamed = CreateObject("ADODB.Recordset")
             OpenConnection(ObjConnection_Renamed, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAMain.lst", True))
             OpenRecordSet(ObjRecordSet_Renamed, "Select * from tblServers where [Domain Name]='" & Replace(AStr_Domain, "'", "''") & "'", ObjConnection_Renamed, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
-        ElseIf ADConnectionManager.BackEndDatabase = Common.DataBaseType.SQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If OpenDBConnectionEx(ObjConnection_Renamed, ADConnectionManager.GetSQLDBName()) Then
                 NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(ObjConnection_Renamed, ObjRecordSet_Renamed, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblServers] where [Domain Name]='" & Replace(AStr_Domain, "'", "''") & "'")
             End If
@@ -135,7 +135,7 @@ Partial Module ReportHelpers
 ' Both the normal path and the error path (through Resume L0) close the recordset and connection
 ' here.
 L0:
-        If ADConnectionManager.BackEndDatabase = Common.DataBaseType.MDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(ObjRecordSet_Renamed, True)
             CloseConnection(ObjConnection_Renamed)
         Else

@@ -32,14 +32,14 @@ Partial Module ReportHelpers
         ' Clearing both the domains and servers tables makes HasData below find no rows, which
         ' forces the rebuild.
         If DeleteTable = True Then
-            If ADConnectionManager.BackEndDatabase = WindowsManagementLibrary.DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 DeleteTableRows("tblDomains", CurrentPath("NTFSSAMain.lst", True), "")
                 DeleteTableRows("tblServers", CurrentPath("NTFSSAMain.lst", True), "")
 
                 webserver = NTFS_MDB_DOMAIN_QUERY
 
-            ElseIf ADConnectionManager.BackEndDatabase = WindowsManagementLibrary.DatabaseType.MSSQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & "MainDBtblDomains]", ADConnectionManager.GetSQLDBName, "")
                 ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & "MainDBtblServers]", ADConnectionManager.GetSQLDBName, "")
@@ -48,15 +48,15 @@ Partial Module ReportHelpers
             End If
 
         Else
-            If ADConnectionManager.BackEndDatabase = WindowsManagementLibrary.DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 webserver = NTFS_MDB_DOMAIN_QUERY
-            ElseIf ADConnectionManager.BackEndDatabase = WindowsManagementLibrary.DatabaseType.MSSQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 webserver = "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblDomains]"
             End If
         End If
 
         ' SQL Server uses the database name, while Access uses the full path of NTFSSAMain.lst.
-        DBPath = CStr(IIf(ADConnectionManager.BackEndDatabase = WindowsManagementLibrary.DatabaseType.MSSQLServer, ADConnectionManager.GetSQLDBName(), CurrentPath("NTFSSAMain.lst", True)))
+        DBPath = CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer, ADConnectionManager.GetSQLDBName(), CurrentPath("NTFSSAMain.lst", True)))
 
         ' An empty domains table, including one just cleared through DeleteTable, triggers a fresh
         ' domain enumeration through ARKInfo before the table is read below.
@@ -71,7 +71,7 @@ Partial Module ReportHelpers
             conTmp = CreateObject("NTFSSecSuiteSupport.ARKInfo")
             conTmp.ErrorLogFileName = CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
 
-            If (ADConnectionManager.BackEndDatabase = WindowsManagementLibrary.DatabaseType.Access) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
 
                 conTmp.IsMDB = True
             Else
@@ -90,7 +90,7 @@ Partial Module ReportHelpers
             conTmp.GetDomainList(CurrentPath("NTFSSAMain.lst", True))
 
             ' Only the SQL path opened tmpCon and tmpRst, so only that path closes them.
-            If ADConnectionManager.BackEndDatabase <> WindowsManagementLibrary.DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase <> mGlob.backendDatabase.MSAccess Then
                 CloseRecordsetEx(tmpRst)
                 CloseDBConnectionEx(tmpCon)
             End If
@@ -102,7 +102,7 @@ Partial Module ReportHelpers
         conTmp = CreateObject("ADODB.Connection")
         rsTmp = CreateObject("ADODB.Recordset")
 
-        If ADConnectionManager.BackEndDatabase = WindowsManagementLibrary.DatabaseType.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             conTmp = CreateObject("ADODB.Connection")
             rsTmp = CreateObject("ADODB.Recordset")
@@ -113,7 +113,7 @@ Partial Module ReportHelpers
                 Res = OpenRecordSet(rsTmp, NTFS_MDB_DOMAIN_QUERY, conTmp, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
             End If
 
-        ElseIf ADConnectionManager.BackEndDatabase = WindowsManagementLibrary.DatabaseType.MSSQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             AllReady = OpenDBConnectionEx(conTmp, GObj_DataHandler.SingleSQLDbName("DomainList"))
 
@@ -216,7 +216,7 @@ Partial Module ReportHelpers
 ' match the back end.
 exit_proc:
 
-        If ADConnectionManager.BackEndDatabase = WindowsManagementLibrary.DatabaseType.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(rsTmp, True)
             CloseConnection(conTmp)
         Else

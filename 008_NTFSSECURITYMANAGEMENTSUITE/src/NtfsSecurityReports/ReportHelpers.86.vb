@@ -19,14 +19,14 @@ Partial Module ReportHelpers
             ' The backend is checked on every call. Only the Access path creates its own ADODB
             ' connection object here. The SQL Server path passes the variable while it is still
             ' Nothing.
-            If ADConnectionManager.BackEndDatabase = modGeneral.DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objAccessConnection = CreateObject("ADODB.Connection")
                 Result = OpenConnection(objAccessConnection, Gobj_Manager_DataHandler.DbName(MANAGER_INFO_DB))
             Else
                 Result = OpenDBConnectionEx(objAccessConnection, Gobj_Manager_DataHandler.SingleSQLDbName(MANAGER_INFO_DB))
             End If
             If Result Then
-                If ADConnectionManager.BackEndDatabase = modGeneral.DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objAccessRecordset = CreateObject("ADODB.Recordset")
                     ' Rows are keyed by TaskName, which must match the tree node's Name, not its
                     ' Text.
@@ -53,13 +53,13 @@ Partial Module ReportHelpers
                     End If
                     ' The recordset is closed only when it was opened. The connection below is
                     ' closed whenever it was opened, even if no record was found.
-                    If ADConnectionManager.BackEndDatabase = modGeneral.DatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(objAccessRecordset, True)
                     Else
                         CloseRecordsetEx(objAccessRecordset)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = modGeneral.DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(objAccessConnection)
                 Else
                     CloseDBConnectionEx(objAccessConnection)
@@ -81,14 +81,14 @@ Partial Module ReportHelpers
         Dim Result As Boolean = False
         Dim RecordFound As Boolean = False
         Try
-            If ADConnectionManager.BackEndDatabase = modGeneral.DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objAccessConnection = CreateObject("ADODB.Connection")
                 Result = OpenConnection(objAccessConnection, Gobj_Manager_DataHandler.DbName(MANAGER_INFO_DB))
             Else
                 Result = OpenDBConnectionEx(objAccessConnection, Gobj_Manager_DataHandler.SingleSQLDbName(MANAGER_INFO_DB))
             End If
             If Result Then
-                If ADConnectionManager.BackEndDatabase = modGeneral.DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objAccessRecordset = CreateObject("ADODB.Recordset")
                     RecordFound = OpenRecordSet(objAccessRecordset, "Select * from [tblRevokeManagerSharedFoldersList] where [TaskName]=" & Quotes(Node.Name), objAccessConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -110,13 +110,13 @@ Partial Module ReportHelpers
                             objAccessRecordset.Movenext()
                         Loop
                     End If
-                    If ADConnectionManager.BackEndDatabase = modGeneral.DatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(objAccessRecordset, True)
                     Else
                         CloseRecordsetEx(objAccessRecordset)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = modGeneral.DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(objAccessConnection)
                 Else
                     CloseDBConnectionEx(objAccessConnection)
@@ -137,14 +137,14 @@ Partial Module ReportHelpers
         Dim RecordFound As Boolean = False
         Dim SearchStartString As String, SearchEndString As String
         Try
-            If ADConnectionManager.BackEndDatabase = modGeneral.DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objAccessConnection = CreateObject("ADODB.Connection")
                 Result = OpenConnection(objAccessConnection, Gobj_Manager_DataHandler.DbName(MANAGER_INFO_DB))
             Else
                 Result = OpenDBConnectionEx(objAccessConnection, Gobj_Manager_DataHandler.SingleSQLDbName(MANAGER_INFO_DB))
             End If
             If Result Then
-                If ADConnectionManager.BackEndDatabase = modGeneral.DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objAccessRecordset = CreateObject("ADODB.Recordset")
                     RecordFound = OpenRecordSet(objAccessRecordset, "Select * from [tblRevokeManagerFolderSearch] where [TaskName]=" & Quotes(Node.Name), objAccessConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -173,13 +173,13 @@ Partial Module ReportHelpers
                             objAccessRecordset.Movenext()
                         Loop
                     End If
-                    If ADConnectionManager.BackEndDatabase = modGeneral.DatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(objAccessRecordset, True)
                     Else
                         CloseRecordsetEx(objAccessRecordset)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = modGeneral.DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(objAccessConnection)
                 Else
                     CloseDBConnectionEx(objAccessConnection)
@@ -200,14 +200,14 @@ Partial Module ReportHelpers
         Dim RecordFound As Boolean = False
 
         Try
-            If ADConnectionManager.BackEndDatabase = modGeneral.DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objAccessConnection = CreateObject("ADODB.Connection")
                 Result = OpenConnection(objAccessConnection, Gobj_Manager_DataHandler.DbName(MANAGER_INFO_DB))
             Else
                 Result = OpenDBConnectionEx(objAccessConnection, Gobj_Manager_DataHandler.SingleSQLDbName(MANAGER_INFO_DB))
             End If
             If Result Then
-                If ADConnectionManager.BackEndDatabase = modGeneral.DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objAccessRecordset = CreateObject("ADODB.Recordset")
                     RecordFound = OpenRecordSet(objAccessRecordset, "Select * from [tblRevokeManagerFolderLevels] where [TaskName]=" & Quotes(Node.Name), objAccessConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -230,13 +230,13 @@ Partial Module ReportHelpers
                             objAccessRecordset.Movenext()
                         Loop
                     End If
-                    If ADConnectionManager.BackEndDatabase = modGeneral.DatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(objAccessRecordset, True)
                     Else
                         CloseRecordsetEx(objAccessRecordset)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = modGeneral.DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(objAccessConnection)
                 Else
                     CloseDBConnectionEx(objAccessConnection)
