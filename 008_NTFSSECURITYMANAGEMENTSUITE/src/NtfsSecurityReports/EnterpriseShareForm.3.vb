@@ -37,10 +37,10 @@ Partial Friend Class frmEnterpriseWithShares
 
         ' sCurTName is set only for SQL Server, so on Access the table name has no resource
         ' prefix. With any other engine the connection is never opened and nothing is saved.
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mADConnectionMGR.DBEngine.MSAccess Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             retRS = CreateObject("ADODB.Connection")
             bConnOpen = ReportHelpers.OpenConnection(retRS, GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mADConnectionMGR.DBEngine.MSSqlServer Then
+        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             bConnOpen = ReportHelpers.OpenDBConnectionEx(retRS, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             sCurTName = GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
@@ -61,12 +61,12 @@ Partial Friend Class frmEnterpriseWithShares
                 ' skipped above.
                 Call ReportHelpers.SaveReportHostInputOption(sTab, Nothing, True, hostSource, hostInputValue, listType)
 
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mADConnectionMGR.DBEngine.MSAccess Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objSrcRs = CreateObject("ADODB.Recordset")
                     ' "where 1=2" matches no rows. It opens an empty recordset with the table's
                     ' columns, so AddNew can append without reading existing schedules.
                     bRsOpen = ReportHelpers.OpenRecordSet(objSrcRs, "Select * from tblSchedules where 1=2", retRS, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mADConnectionMGR.DBEngine.MSSqlServer Then
+                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     bRsOpen = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(retRS, objSrcRs, "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & sCurTName & "tblSchedules] where 1=2")
                 End If
                 If bRsOpen Then
@@ -105,14 +105,14 @@ Partial Friend Class frmEnterpriseWithShares
                     Next
                     ' A new recordset is opened and closed for each report tab. The connection
                     ' stays open until all tabs are written.
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mADConnectionMGR.DBEngine.MSAccess Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(objSrcRs, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(objSrcRs)
                     End If
                 End If
             Next
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mADConnectionMGR.DBEngine.MSAccess Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(retRS)
             Else
                 ReportHelpers.CloseDBConnectionEx(retRS)
@@ -131,10 +131,10 @@ Partial Friend Class frmEnterpriseWithShares
         Dim bRsOpen As Boolean = False
         Dim sTab As String, sNodeName As String
         Dim sCurTName As String = String.Empty
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mADConnectionMGR.DBEngine.MSAccess Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             retRS = CreateObject("ADODB.Connection")
             bConnOpen = ReportHelpers.OpenConnection(retRS, GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mADConnectionMGR.DBEngine.MSSqlServer Then
+        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             bConnOpen = ReportHelpers.OpenDBConnectionEx(retRS, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             sCurTName = GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
@@ -144,10 +144,10 @@ Partial Friend Class frmEnterpriseWithShares
                 retRS.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & sCurTName & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTab), , CShort(128))
                 Call ReportHelpers.SaveReportHostInputOption(sTab, Nothing, True, hostSource, hostInputValue, listType)
 
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mADConnectionMGR.DBEngine.MSAccess Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objSrcRs = CreateObject("ADODB.Recordset")
                     bRsOpen = ReportHelpers.OpenRecordSet(objSrcRs, "Select * from tblSchedules where 1=2", retRS, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mADConnectionMGR.DBEngine.MSSqlServer Then
+                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     bRsOpen = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(retRS, objSrcRs, "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & sCurTName & "tblSchedules] where 1=2")
                 End If
                 If bRsOpen Then
@@ -169,14 +169,14 @@ Partial Friend Class frmEnterpriseWithShares
                             objSrcRs.Update()
                         End If
                     Next
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mADConnectionMGR.DBEngine.MSAccess Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(objSrcRs, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(objSrcRs)
                     End If
                 End If
             Next
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mADConnectionMGR.DBEngine.MSAccess Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(retRS)
             Else
                 ReportHelpers.CloseDBConnectionEx(retRS)

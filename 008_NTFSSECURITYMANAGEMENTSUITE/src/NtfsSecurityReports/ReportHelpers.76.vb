@@ -19,14 +19,14 @@ Partial Module ReportHelpers
         Try
             ' Access opens a COM ADODB connection created here. Any other backend goes through
             ' OpenDBConnectionEx with the single SQL database name.
-            If (ADConnectionManager.BackEndDatabase = DBType.Access_2007) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 oConn = CreateObject("ADODB.Connection")
                 bTrack = OpenConnection(oConn, Gobj_Manager_DataHandler.DbName(MANAGER_POWER_SEARCH))
             Else
                 bTrack = OpenDBConnectionEx(oConn, Gobj_Manager_DataHandler.SingleSQLDbName(MANAGER_POWER_SEARCH))
             End If
             If (bTrack = True) Then
-                If (ADConnectionManager.BackEndDatabase = DBType.Access_2007) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     oRecord = CreateObject("ADODB.Recordset")
                     bIsRecordSetOpen = OpenRecordSet(oRecord, "Select * from [tblSearchReports]", oConn, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -52,13 +52,13 @@ Partial Module ReportHelpers
                     Loop
                     ' Each recordset and connection is closed with the helper that matches the
                     ' backend that opened it.
-                    If (ADConnectionManager.BackEndDatabase = DBType.Access_2007) Then
+                    If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                         CloseRecordset(oRecord, True)
                     Else
                         CloseRecordsetEx(oRecord)
                     End If
                 End If
-                If (ADConnectionManager.BackEndDatabase = DBType.Access_2007) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     CloseConnection(oConn)
                 Else
                     CloseDBConnectionEx(oConn)
@@ -79,14 +79,14 @@ Partial Module ReportHelpers
         Dim bTrack As Boolean = False
         Dim bIsRecordSetOpen As Boolean = False
         Try
-            If (ADConnectionManager.BackEndDatabase = DBType.Access_2007) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 oConn = CreateObject("ADODB.Connection")
                 bTrack = OpenConnection(oConn, Gobj_Manager_DataHandler.DbName(MANAGER_POWER_SEARCH))
             Else
                 bTrack = OpenDBConnectionEx(oConn, Gobj_Manager_DataHandler.SingleSQLDbName(MANAGER_POWER_SEARCH))
             End If
             If (bTrack = True) Then
-                If (ADConnectionManager.BackEndDatabase = DBType.Access_2007) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     oRecord = CreateObject("ADODB.Recordset")
                     ' The task name goes through Quotes before it is joined into the WHERE clause.
                     bIsRecordSetOpen = OpenRecordSet(oRecord, "Select * from [tblSharedFoldersList] where [TaskName]=" & Quotes(strTaskName), oConn, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
@@ -104,13 +104,13 @@ Partial Module ReportHelpers
                             oRecord.Movenext()
                         Loop
                     End If
-                    If (ADConnectionManager.BackEndDatabase = DBType.Access_2007) Then
+                    If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                         CloseRecordset(oRecord, True)
                     Else
                         CloseRecordsetEx(oRecord)
                     End If
                 End If
-                If (ADConnectionManager.BackEndDatabase = DBType.Access_2007) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     CloseConnection(oConn)
                 Else
                     CloseDBConnectionEx(oConn)

@@ -1486,14 +1486,14 @@ ErrHandler:
         mScheduleSettings.ScheduledPermissionCategory = ReportType
 
         If mScheduleSettings.ScheduledPermissionCategory = ReportHelpers.PermissionCategory.PERMISSIONS_GRANT_PERMISSIONS Then
-            My.Forms.frmGrantPermissionWizard.ScheduleTaskName = "Grant Permissions"
-            My.Forms.frmGrantPermissionWizard.blnEditSchedule = blnForSchedule
+            My.Forms.GrantPermissionWizard.ScheduleTaskName = "Grant Permissions"
+            My.Forms.GrantPermissionWizard.blnEditSchedule = blnForSchedule
             ' The stored task data is staged before any wizard opens. This runs even when the
             ' export format is "Archive" and no wizard is shown.
             ReportHelpers.MoveDataForGrantTask("Temp", mScheduleSettings)
         ElseIf mScheduleSettings.ScheduledPermissionCategory = ReportHelpers.PermissionCategory.PERMISSIONS_REVOKE_PERMISSIONS Then
-            My.Forms.frmRevokePermissionWizard.ScheduleTaskName = "Revoke Permissions"
-            My.Forms.frmRevokePermissionWizard.blnEditSchedule = blnForSchedule
+            My.Forms.RevokePermissionWizard.ScheduleTaskName = "Revoke Permissions"
+            My.Forms.RevokePermissionWizard.blnEditSchedule = blnForSchedule
             ReportHelpers.MoveDataForRevokeTask("Temp", mScheduleSettings)
         End If
 
@@ -1501,18 +1501,18 @@ ErrHandler:
         If mScheduleSettings.TaskExportFormat = "Archive" Then
             Refresh()
         ElseIf mScheduleSettings.ScheduledPermissionCategory = ReportHelpers.PermissionCategory.PERMISSIONS_GRANT_PERMISSIONS Then
-            My.Forms.frmGrantPermissionWizard.gTaskSettings = mScheduleSettings
+            My.Forms.GrantPermissionWizard.gTaskSettings = mScheduleSettings
 
-            My.Forms.frmGrantPermissionWizard.ShowDialog()
+            My.Forms.GrantPermissionWizard.ShowDialog()
             ' Setting a My.Forms default instance to Nothing disposes it, so the next edit gets a
             ' fresh wizard.
-            My.Forms.frmGrantPermissionWizard = Nothing
+            My.Forms.GrantPermissionWizard = Nothing
             Refresh()
         ElseIf mScheduleSettings.ScheduledPermissionCategory = ReportHelpers.PermissionCategory.PERMISSIONS_REVOKE_PERMISSIONS Then
-            My.Forms.frmRevokePermissionWizard.gTaskSettings = mScheduleSettings
+            My.Forms.RevokePermissionWizard.gTaskSettings = mScheduleSettings
 
-            My.Forms.frmRevokePermissionWizard.ShowDialog()
-            My.Forms.frmRevokePermissionWizard = Nothing
+            My.Forms.RevokePermissionWizard.ShowDialog()
+            My.Forms.RevokePermissionWizard = Nothing
             Refresh()
         End If
 
