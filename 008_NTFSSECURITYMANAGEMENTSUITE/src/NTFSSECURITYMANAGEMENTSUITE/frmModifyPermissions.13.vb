@@ -40,7 +40,7 @@ Partial Public Class frmModifyPermissions
             selectedIndexFrmReplace.SharePath = sharename
 
             ' Trial status is checked again on each click, not cached from a previous one.
-            If gFennodexEvalType = FENNODEXEvalType.TrialVersion Then
+            If gFennodexEvalType = FENNODEXEvalType.Evaluation Then
                 _isEvalVersion = True
 
             Else
@@ -295,7 +295,7 @@ NextReplace:
             PermissionChangeinfo.SelectedAccountsid = Me.selectedaccountSid
             selectedIndexFrmReplace.SharePath = sharename
 
-            If gFennodexEvalType = FENNODEXEvalType.TrialVersion Then
+            If gFennodexEvalType = FENNODEXEvalType.Evaluation Then
                 _isEvalVersion = True
 
             Else
@@ -520,8 +520,8 @@ NextReplace:
             If IsNothing(Me.MdiParent) Then
                 ' The main form is made an MDI container before it is assigned as the parent.
                 ' Windows Forms rejects a parent that is not a container.
-                Shell.AppHost.Forms.MainForm.IsMdiContainer = True
-                Me.MdiParent = Shell.AppHost.Forms.MainForm
+                My.Forms.MainForm.IsMdiContainer = True
+                Me.MdiParent = My.Forms.MainForm
             End If
 
             If Not Me.MdiParent.IsMdiContainer Then

@@ -134,7 +134,7 @@ Partial Module ReportHelpers
             ' Evaluation mode is set only for the STD_EVAL licence type and is passed to the
             ' Mailer with the record limit.
             CheckEval(False, gstrCurrentModuleName, gstrCurrentModuleVersion)
-            If gFennodexEvalType = FENNODEXEvalType.STD_EVAL Then
+            If gFennodexEvalType = FENNODEXEvalType.Evaluation Then
                 isEvaluation = True
             Else
                 isEvaluation = False
@@ -197,9 +197,9 @@ Partial Module ReportHelpers
             ' Permission reports always read through OLE DB from strDBFullPath, whatever backend
             ' is configured.
             If Not IsPermissionReport Then
-                If ADConnectionManager.BackEndDatabase = BackendDatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     isConnectionOpened = OpenOLEDBConnection(objConnection, strDBFullPath)
-                ElseIf ADConnectionManager.BackEndDatabase = BackendDatabaseType.MSSQLServer Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     isConnectionOpened = OpenSQLConnection(SqlConnection)
                 End If
             Else
@@ -208,11 +208,11 @@ Partial Module ReportHelpers
            
             If isConnectionOpened Then
                 If Not IsPermissionReport Then
-                    If ADConnectionManager.BackEndDatabase = BackendDatabaseType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         objAdapter = New OleDbDataAdapter(strQuery, objConnection)
                         objResultxmlDs = New DataSet
                         objAdapter.Fill(objResultxmlDs, "ResultTable")
-                    ElseIf ADConnectionManager.BackEndDatabase = BackendDatabaseType.MSSQLServer Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         objSqlAdapter = New SqlClient.SqlDataAdapter(strQuery, SqlConnection)
                         objResultxmlDs = New DataSet
                         objSqlAdapter.Fill(objResultxmlDs, "ResultTable")
@@ -226,7 +226,7 @@ Partial Module ReportHelpers
                 ' The SQL Server connection is closed as soon as the data is filled. The OLE DB
                 ' connection stays open until the check below.
                 If Not IsPermissionReport Then
-                    If ADConnectionManager.BackEndDatabase = BackendDatabaseType.MSSQLServer Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         objSqlAdapter = Nothing
                         CloseSQLConnection(SqlConnection)
                     End If
@@ -265,11 +265,11 @@ Partial Module ReportHelpers
             End If
             ' The OLE DB connection is closed, and the window lock taken earlier is released, only
             ' for Access or permission reports.
-            If ADConnectionManager.BackEndDatabase = BackendDatabaseType.MSAccess Or IsPermissionReport Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Or IsPermissionReport Then
                 CloseOLEDBConnection(objConnection)
                 LockWindowUpdate(0)
             End If
-            If ADConnectionManager.BackEndDatabase = BackendDatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 intEmailResult = objmailer.ShowEmailDialogForMDB(strQuery, strDBFullPath, False, Nothing, "", Nothing, Nothing, Nothing, False, Nothing, "", "", Nothing, strEmailSettingsText)
             Else
                 intEmailResult = objmailer.ShowEmailDialog(strQuery, CType(ADConnectionManager.CurrentAuthMode, Pelvera.ReportServices.mGlob.AuthenticationMode), strDBFullPath, ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword, False, Nothing, "", Nothing, Nothing, Nothing, False, Nothing, "", "", strEmailSettingsText)
@@ -308,7 +308,7 @@ Partial Module ReportHelpers
         Dim objmailer As Pelvera.DirectoryServices.Mailer
         Try
             CheckEval(False, gstrCurrentModuleName, gstrCurrentModuleVersion)
-            If gFennodexEvalType = FENNODEXEvalType.STD_EVAL Then
+            If gFennodexEvalType = FENNODEXEvalType.Evaluation Then
                 isEvaluation = True
             Else
                 isEvaluation = False
@@ -441,7 +441,7 @@ Partial Module ReportHelpers
     ''' Returns the host input option of the first row for step 2 of the report (and of the task, if
     ''' given), or 0 when no row matches or an error occurs.
     ''' </summary>
-    Public Function GetReportHostInputOption_UserScanProfile(ByVal strReportName As String, ByVal strTaskName As String, ByVal blnFromSchedule As Boolean, ByRef strProfileName As String, ByRef ProfileType As AppConstants.ComputerListType) As Short
+    Public Function GetReportHostInputOption_UserScanProfile(ByVal strReportName As String, ByVal strTaskName As String, ByVal blnFromSchedule As Boolean, ByRef strProfileName As String, ByRef ProfileType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum) As Short
 
         On Error GoTo L1
 
@@ -458,7 +458,7 @@ Partial Module ReportHelpers
         ' The outputs are reset first, so callers see Nothing and spTypeUnknown when no row is
         ' found.
         strProfileName = Nothing
-        ProfileType = AppConstants.ComputerListType.spTypeUnknown
+        ProfileType = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown
         ' Scheduled runs read the TempScheduleInfo database and interactive runs read the Schedule
         ' database.
         If blnFromSchedule Then
