@@ -13,7 +13,7 @@ Partial Public Class DataHandler
         Try
             ' Works on the same archive file that the connection below opens, and runs before that
             ' connection is opened.
-            db.Zap("tblPrimaryKeyList", mGlob.CurrentPath("Archive.src", True), "")
+            mGlob.Zap("tblPrimaryKeyList", mGlob.CurrentPath("Archive.src", True), "")
 
             ' The connection and recordset are late-bound, so every member call on them is
             ' resolved at run time. A misspelt member only fails when the call runs, and that
@@ -23,12 +23,12 @@ Partial Public Class DataHandler
 
             ' If the open fails, no rows are written and control goes straight on to close the
             ' connection, with nothing raised here.
-            If db.OpenConnection(MyConnection, mGlob.CurrentPath("Archive.src", True)) Then
+            If mGlob.OpenConnection(MyConnection, mGlob.CurrentPath("Archive.src", True)) Then
 
                 ' EOF and BOF are both true only on an empty recordset, so the rows are added only
                 ' to an empty table. If the table already has any rows, even a partial set,
                 ' nothing is added.
-                If db.OpenRecordSet(Rs, "Select * from tblPrimaryKeyList", MyConnection, db.CursorTypeEnum.adOpenForwardOnly, db.LockTypeEnum.adLockOptimistic, db.CursorLocationEnum.adUseServer) AndAlso (Rs.EOF And Rs.bof) Then
+                If mGlob.OpenRecordSet(Rs, "Select * from tblPrimaryKeyList", MyConnection, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic, CursorLocationEnum.adUseServer) AndAlso (Rs.EOF And Rs.bof) Then
                     ' Each insert passes exactly 12 values and names no columns, so the values
                     ' must match the table's column count and order. The values are the report
                     ' name, its group, then ten key-column slots, with unused slots left as ''.
@@ -126,12 +126,12 @@ Partial Public Class DataHandler
 
                 ' The recordset is closed only when the connection opened. It is closed after the
                 ' inserts, because its emptiness check is what allows them.
-                db.CloseRecordset(Rs, True)
+                mGlob.CloseRecordset(Rs, True)
             End If
 
             ' This is reached only when nothing above throws. On an exception, control goes to the
             ' Catch and this line does not run.
-            db.CloseConnection(MyConnection)
+            mGlob.CloseConnection(MyConnection)
         Catch ex As Exception
             ' In a VB Catch block, the Err object reflects the caught exception, so its number and
             ' description are what reach the log.

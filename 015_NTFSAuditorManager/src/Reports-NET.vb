@@ -23,7 +23,7 @@ Partial Public Class Reports
     ''' </summary>
     Friend Function GetSQL(Optional ByVal e As String = "") As String
         Dim DataHandler As DataHandler
-        DataHandler = DataHandlerInstance
+        DataHandler = objDataHandler
         Dim Sqlstr As String
         ' The tab name carries a "Reports-" prefix, so "Reports-Report16" becomes "Report16".
         ' Every branch below compares against this stripped ID.
@@ -63,7 +63,7 @@ Partial Public Class Reports
             For i = 0 To UBound(CriteriaArr)
                 ' A criterion counts only if it is also stored as a name in tblreportconfig. This
                 ' costs one query per criterion.
-                If CommonModule.Utils.HasData("Select name from tblreportconfig where name = " & CommonModule.Utils.Quotes(CriteriaArr(i)), DataHandler.DbName(".")) Then
+                If mGlob.HasData("Select name from tblreportconfig where name = " & mGlob.Quotes(CriteriaArr(i)), DataHandler.DbName(".")) Then
                     ' A criterion containing "User" maps to UserName, and one containing "Group"
                     ' maps to GroupName. "User" is tested first, so a criterion containing both
                     ' maps to UserName. A criterion with neither keeps the column chosen for the
@@ -92,12 +92,12 @@ Partial Public Class Reports
         ElseIf Sqlstr = "Report10" Then
             CriteriaArr = VB6.CopyArray(GetCriteria1)
             For i = 0 To UBound(CriteriaArr)
-                If CommonModule.Utils.HasData("Select name from tblreportconfig where name = " & CommonModule.Utils.Quotes(CriteriaArr(i)), DataHandler.DbName(".")) Then
+                If mGlob.HasData("Select name from tblreportconfig where name = " & mGlob.Quotes(CriteriaArr(i)), DataHandler.DbName(".")) Then
                     ' Builds a comma-separated list of Type values by appending " Info." to each
                     ' matched criterion and passing the result through Quotes. Example: matches
                     ' "Local Groups" and "Domain Groups" give Quotes("Local Groups
                     ' Info."),Quotes("Domain Groups Info.").
-                    strADcreteria = strADcreteria & IIf(strADcreteria = "", CommonModule.Utils.Quotes(CriteriaArr(i) & " Info."), "," & CommonModule.Utils.Quotes(CriteriaArr(i) & " Info."))
+                    strADcreteria = strADcreteria & IIf(strADcreteria = "", mGlob.Quotes(CriteriaArr(i) & " Info."), "," & mGlob.Quotes(CriteriaArr(i) & " Info."))
                 End If
             Next
             strTable = "(" & strADcreteria & ")"
@@ -131,7 +131,7 @@ Partial Public Class Reports
                 ' tblReportConfig inside the subqueries, is qualified with the database and the
                 ' prefix-plus-timestamp name. For example, database "Audit", prefix "P_" and
                 ' timestamp "S_" give [Audit].dbo.[P_S_tblShare].
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblShare] where ([ShareType] in (Select [name] from [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblReportConfig] where name is not null) or ShareName like 'Error:%') And (DomainName in (Select detail1 from [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblReportConfig] where detail1 is not null) or ServerName in (Select detail1 from [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblReportConfig] where [detail1] is not null) and [DomainName] = ' ')"
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare] where ([ShareType] in (Select [name] from [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblReportConfig] where name is not null) or ShareName like 'Error:%') And (DomainName in (Select detail1 from [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblReportConfig] where detail1 is not null) or ServerName in (Select detail1 from [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblReportConfig] where [detail1] is not null) and [DomainName] = ' ')"
 
             Else
                 GetSQL = " From tblShare where ([ShareType] in (Select name from tblReportConfig where name <> null) or ShareName like 'Error:%') And (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
@@ -140,7 +140,7 @@ Partial Public Class Reports
             If ADConnectionManager.BackEndDatabase = 1 Then
                 ' tblShare and tblShareSecurity are joined on domain, server and share name. In
                 ' the security table the share name is held in SecShareName.
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblShare],[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblShareSecurity] where ([ShareType] in (Select [name] from [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblReportConfig] where [name] is not null) or [ShareName] like 'Error%') And ([" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblShare].DomainName in (Select detail1 from [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblReportConfig] where detail1 is not null) or [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblShare].[ServerName] in (Select detail1 from [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblReportConfig] where [detail1] is not null) and [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblShare].[DomainName ]= ' ') And [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblShare].DomainName =[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblShareSecurity].[DomainName] And [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblShare].ServerName =[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblShareSecurity].ServerName And [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblShare].[ShareName] =[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblShareSecurity].[SecShareName]"
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare],[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShareSecurity] where ([ShareType] in (Select [name] from [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblReportConfig] where [name] is not null) or [ShareName] like 'Error%') And ([" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare].DomainName in (Select detail1 from [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblReportConfig] where detail1 is not null) or [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare].[ServerName] in (Select detail1 from [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblReportConfig] where [detail1] is not null) and [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare].[DomainName ]= ' ') And [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare].DomainName =[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShareSecurity].[DomainName] And [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare].ServerName =[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShareSecurity].ServerName And [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare].[ShareName] =[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShareSecurity].[SecShareName]"
             Else
                 GetSQL = " From tblShare,tblShareSecurity where ([ShareType] in (Select name from tblReportConfig where name <> null) or [ShareName] like 'Error%') And (tblShare.DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or tblShare.ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and tblShare.DomainName = ' ') And tblShare.DomainName = tblShareSecurity.DomainName And tblShare.ServerName = tblShareSecurity.ServerName And tblShare.ShareName = tblShareSecurity.SecShareName"
             End If
@@ -161,20 +161,20 @@ Partial Public Class Reports
                 ' tables prefix and the timestamp. For example, database "Audit", prefix "P_",
                 ' task "T_" and timestamp "S_" give [Audit].dbo.[P_T_S_tblUserGroups-Folders].
                 ' Reports 16, 17, 216, 217, 218, 226, 257 and 258 leave this segment out.
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & _
-                                 DataHandlerInstance.Gstr_TableTimeStamp & "tblUserGroups-Folders], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                 DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblUserGroups-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                 DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblUserGroups-Folders].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                 DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblUserGroups-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName " & _
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
+                                 objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-Folders], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                 objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                 objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-Folders].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                 objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName " & _
                                  " And [User Name] in (Select [Account name] from [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                 DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblAccountsList] where [ReportID] = " & CommonModule.Utils.Quotes(reportName) & ")"
+                                 objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblAccountsList] where [ReportID] = " & mGlob.Quotes(reportName) & ")"
             Else
                 ' The folder and security tables are joined on host name, folder name, folder path
                 ' and share name. Only Host Name is qualified, so each of the other column names
                 ' must exist in just one of the two tables. [User Name] is limited to the accounts
                 ' stored in tblAccountsList under this report's ID.
                 GetSQL = " From [tblUserGroups-Folders], [tblUserGroups-FolderSecurity] Where [tblUserGroups-Folders].[Host Name] = [tblUserGroups-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName " & _
-                         " And [User Name] in (Select [Account name] from tblAccountsList where [ReportID] = " & CommonModule.Utils.Quotes(reportName) & ")"
+                         " And [User Name] in (Select [Account name] from tblAccountsList where [ReportID] = " & mGlob.Quotes(reportName) & ")"
             End If
             ' The path condition is appended after the join terms with " And ".
             If Not IsNothing(sharePath) Then
@@ -190,16 +190,16 @@ Partial Public Class Reports
             ' Unlike Report222, this report has no tblAccountsList test, so rows for every account
             ' are returned.
             If ADConnectionManager.BackEndDatabase = 1 Then
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & _
-                                              DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-UserGroups], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                              DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-UserGroups-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                              DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-UserGroups].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                              DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-UserGroups-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
+                                              objDataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                              objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                              objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                              objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             Else
                 GetSQL = " From [tblFolders-UserGroups], [tblFolders-UserGroups-FolderSecurity] Where [tblFolders-UserGroups].[Host Name] = [tblFolders-UserGroups-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
 
             End If
-            If Not (CommonModule.Utils.ISEmpty(sharePath)) Then
+            If Not (mGlob.ISEmpty(sharePath)) Then
                 GetSQL = GetSQL & " And " & sharePath
             End If
 
@@ -212,7 +212,7 @@ Partial Public Class Reports
             If ADConnectionManager.BackEndDatabase = 1 Then
                 ' This table is queried alone, so the path condition opens the WHERE clause
                 ' instead of extending it.
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFiles-UserGroups]"
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups]"
                 If Not IsNothing(sharePath) Then
                     GetSQL = GetSQL & " Where " & sharePath
                 End If
@@ -233,14 +233,14 @@ Partial Public Class Reports
             sharePath = GetSqlStr(e, "[Full Path]")
 
             If ADConnectionManager.BackEndDatabase = 1 Then
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-SOXUserGroups], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                 DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-SOXUserGroups-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                 DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-SOXUserGroups].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                 DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-SOXUserGroups-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-SOXUserGroups], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                 objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-SOXUserGroups-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                 objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-SOXUserGroups].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                 objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-SOXUserGroups-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             Else
                 GetSQL = " From [tblFolders-SOXUserGroups], [tblFolders-SOXUserGroups-FolderSecurity] Where [tblFolders-SOXUserGroups].[Host Name] = [tblFolders-SOXUserGroups-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             End If
-            If Not (CommonModule.Utils.ISEmpty(sharePath)) Then
+            If Not (mGlob.ISEmpty(sharePath)) Then
                 GetSQL = GetSQL & " And " & sharePath
             End If
 
@@ -251,15 +251,15 @@ Partial Public Class Reports
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
             sharePath = GetSqlStr(e, "[Share Path]")
             If ADConnectionManager.BackEndDatabase = 1 Then
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & _
-                                              DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                              DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-User-FolderPermissionsSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                              DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                              DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-User-FolderPermissionsSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
+                                              objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                              objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-FolderPermissionsSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                              objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                              objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-FolderPermissionsSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             Else
                 GetSQL = " From [tblFolders-Users-FolderPermissions], [tblFolders-User-FolderPermissionsSecurity] Where [tblFolders-Users-FolderPermissions].[Host Name] = [tblFolders-User-FolderPermissionsSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             End If
-            If Not (CommonModule.Utils.ISEmpty(sharePath)) Then
+            If Not (mGlob.ISEmpty(sharePath)) Then
                 GetSQL = GetSQL & " And " & sharePath
             End If
 
@@ -274,18 +274,18 @@ Partial Public Class Reports
             If ADConnectionManager.BackEndDatabase = 1 Then
                 ' File reports join on [Folder/File Name] and [Folder/File Path] instead of
                 ' [Sub-Folders] and [Folder Path].
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & _
-                                 DataHandlerInstance.Gstr_TableTimeStamp & "tblUserGroups-Files], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                 DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblUserGroups-FileSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                 DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblUserGroups-Files].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                 DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblUserGroups-FileSecurity].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path] = [SecFolder/FilePath] And [Share Name]=[SecShareName] " & _
-                                 " And [User Name] in (Select [Account name] from [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblAccountsList] where [ReportID] = " & CommonModule.Utils.Quotes(reportName) & ")"
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
+                                 objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-Files], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                 objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-FileSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                 objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-Files].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                 objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-FileSecurity].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path] = [SecFolder/FilePath] And [Share Name]=[SecShareName] " & _
+                                 " And [User Name] in (Select [Account name] from [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblAccountsList] where [ReportID] = " & mGlob.Quotes(reportName) & ")"
             Else
 
                 GetSQL = " From [tblUserGroups-Files], [tblUserGroups-FileSecurity]" &
                        " Where [tblUserGroups-Files].[Host Name] = [tblUserGroups-FileSecurity].[Host Name] " &
                        " And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path] = [SecFolder/FilePath] And [Share Name]=[SecShareName] " &
-                       " And [User Name] in (Select [Account name] from tblAccountsList where [ReportID] = " & CommonModule.Utils.Quotes(reportName) & ")"
+                       " And [User Name] in (Select [Account name] from tblAccountsList where [ReportID] = " & mGlob.Quotes(reportName) & ")"
             End If
             If Not IsNothing(sharePath) Then
                 GetSQL = GetSQL & " And " & sharePath
@@ -298,11 +298,11 @@ Partial Public Class Reports
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
             sharePath = GetSqlStr(e, "[Share Path]")
             If ADConnectionManager.BackEndDatabase = 1 Then
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & _
-                                              DataHandlerInstance.Gstr_TableTimeStamp & "tblFiles-UserGroups], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                              DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                              DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFiles-UserGroups].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                              DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=[SecShareName]"
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
+                                              objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                              objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                              objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                              objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=[SecShareName]"
             Else
                 GetSQL = " From [tblFiles-UserGroups], [tblFiles-UserGroups-FileSecurity]" &
                          " Where [tblFiles-UserGroups].[Host Name] = [tblFiles-UserGroups-FileSecurity].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=[SecShareName]"
@@ -319,8 +319,8 @@ Partial Public Class Reports
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
             sharePath = GetSqlStr(e, "[Share Path]")
             If ADConnectionManager.BackEndDatabase = 1 Then
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions],[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-User-EffectivePermissionsSecurity]" & _
-                         " Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions].[Host Name] =[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-User-EffectivePermissionsSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions],[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-EffectivePermissionsSecurity]" & _
+                         " Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions].[Host Name] =[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-EffectivePermissionsSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             Else
                 GetSQL = " From [tblFolders-Users-EffectivePermissions],[tblFolders-User-EffectivePermissionsSecurity]" &
                          " Where [tblFolders-Users-EffectivePermissions].[Host Name] =[tblFolders-User-EffectivePermissionsSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
@@ -337,10 +337,10 @@ Partial Public Class Reports
             sharePath = GetSqlStr(e, "[Share Path]")
 
             If ADConnectionManager.BackEndDatabase = 1 Then
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions],[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & _
-                                DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissionsSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & _
-                                DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & _
-                                DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissionsSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions],[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
+                                objDataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissionsSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
+                                objDataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
+                                objDataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissionsSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             Else
                 GetSQL = " From [tblFolders-Specific-EffectivePermissions], [tblFolders-Specific-EffectivePermissionsSecurity] Where [tblFolders-Specific-EffectivePermissions].[Host Name] = [tblFolders-Specific-EffectivePermissionsSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             End If
@@ -363,15 +363,15 @@ Partial Public Class Reports
             Else
 
 
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-Users-DACFolderPermissions],[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-User-DACFolderPermissionsSecurity]" & _
-                                        " Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-Users-DACFolderPermissions].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-User-DACFolderPermissionsSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-DACFolderPermissions],[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-DACFolderPermissionsSecurity]" & _
+                                        " Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-DACFolderPermissions].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-DACFolderPermissionsSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
 
             End If
             If Not IsNothing(sharePath) Then
                 ' e is matched anywhere inside [Folder Path], with LIKE wildcards on both sides.
                 ' For example, e "Finance" gives [Folder Path] like Quotes("%Finance%"). A % or _
                 ' inside e also acts as a wildcard.
-                GetSQL = GetSQL & " And ([Folder Path] like " & CommonModule.Utils.Quotes("%" & e & "%") & ")"
+                GetSQL = GetSQL & " And ([Folder Path] like " & mGlob.Quotes("%" & e & "%") & ")"
             End If
 
         ElseIf Sqlstr = "Report216" Then
@@ -387,12 +387,12 @@ Partial Public Class Reports
             Else
 
 
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-Users-DACFolderPermissions],[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-User-DACFolderPermissionsSecurity]" & _
-                                        " Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-Users-DACFolderPermissions].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-User-DACFolderPermissionsSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-DACFolderPermissions],[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-DACFolderPermissionsSecurity]" & _
+                                        " Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-DACFolderPermissions].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-DACFolderPermissionsSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
 
             End If
             If Not IsNothing(sharePath) Then
-                GetSQL = GetSQL & " And ([Folder Path] like " & CommonModule.Utils.Quotes("%" & e & "%") & ")"
+                GetSQL = GetSQL & " And ([Folder Path] like " & mGlob.Quotes("%" & e & "%") & ")"
             End If
 
         ElseIf Sqlstr = "Report217" Then
@@ -409,8 +409,8 @@ Partial Public Class Reports
             Else
 
 
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblCAPDetails],[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblCARDetails]" & _
-                                        " Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblCAPDetails].[Rule Value] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblCARDetails].[Rule Name]"
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblCAPDetails],[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblCARDetails]" & _
+                                        " Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblCAPDetails].[Rule Value] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblCARDetails].[Rule Name]"
 
             End If
 
@@ -426,7 +426,7 @@ Partial Public Class Reports
 
             Else
 
-                GetSQL = "from [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblFolders-AppliedPolicy]"
+                GetSQL = "from [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-AppliedPolicy]"
 
             End If
 
@@ -437,7 +437,7 @@ Partial Public Class Reports
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
             sharePath = GetSqlStr(e, "[Share Path]")
             If ADConnectionManager.BackEndDatabase = 1 Then
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=[SecShareName]"
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=[SecShareName]"
             Else
                 GetSQL = " From [tblFiles-Users-EffectivePermissions], [tblFiles-User-EffectivePermissionsSecurity] Where [tblFiles-Users-EffectivePermissions].[Host Name] = [tblFiles-User-EffectivePermissionsSecurity].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=[SecShareName]"
             End If
@@ -452,7 +452,7 @@ Partial Public Class Reports
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
             sharePath = GetSqlStr(e, "[Share Path]")
             If ADConnectionManager.BackEndDatabase = 1 Then
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=[SecShareName]"
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=[SecShareName]"
             Else
                 GetSQL = " From [tblFiles-Specific-EffectivePermissions], [tblFiles-Specific-EffectivePermissionsSecurity] Where [tblFiles-Specific-EffectivePermissions].[Host Name] = [tblFiles-Specific-EffectivePermissionsSecurity].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=[SecShareName]"
             End If
@@ -466,7 +466,7 @@ Partial Public Class Reports
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
             If ADConnectionManager.BackEndDatabase = 1 Then
-                GetSQL = "From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblCompare-FolderSecurity]"
+                GetSQL = "From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblCompare-FolderSecurity]"
             Else
                 GetSQL = "From [tblCompare-FolderSecurity] "
             End If
@@ -475,7 +475,7 @@ Partial Public Class Reports
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
             If ADConnectionManager.BackEndDatabase = 1 Then
-                GetSQL = "From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTimeStamp & "tblCompareExportFile-FolderSecurity]"
+                GetSQL = "From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblCompareExportFile-FolderSecurity]"
             Else
                 GetSQL = "From [tblCompareExportFile-FolderSecurity]"
             End If
@@ -489,15 +489,15 @@ Partial Public Class Reports
             sharePath = GetSqlStr(e, "[Share Path]")
 
             If ADConnectionManager.BackEndDatabase = 1 Then
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & _
-                                          DataHandlerInstance.Gstr_TableTimeStamp & "tblExplicit-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblExplicit-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblExplicit-Folder].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblExplicit-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
+                                          objDataHandler.Gstr_TableTimeStamp & "tblExplicit-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblExplicit-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblExplicit-Folder].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblExplicit-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             Else
                 GetSQL = " From [tblExplicit-Folder], [tblExplicit-FolderSecurity] Where [tblExplicit-Folder].[Host Name] = [tblExplicit-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             End If
-            If Not (CommonModule.Utils.ISEmpty(sharePath)) Then
+            If Not (mGlob.ISEmpty(sharePath)) Then
                 GetSQL = GetSQL & " And " & sharePath
             End If
         ElseIf Sqlstr = "Report232" Then
@@ -511,15 +511,15 @@ Partial Public Class Reports
             sharePath = GetSqlStr(e, "[Folder Path]")
 
             If ADConnectionManager.BackEndDatabase = 1 Then
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & _
-                                          DataHandlerInstance.Gstr_TableTimeStamp & "tblBrokenInheritance-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblBrokenInheritance-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblBrokenInheritance-Folder].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblBrokenInheritance-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
+                                          objDataHandler.Gstr_TableTimeStamp & "tblBrokenInheritance-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblBrokenInheritance-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblBrokenInheritance-Folder].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblBrokenInheritance-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             Else
                 GetSQL = " From [tblBrokenInheritance-Folder], [tblBrokenInheritance-FolderSecurity] Where [tblBrokenInheritance-Folder].[Host Name] = [tblBrokenInheritance-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             End If
-            If Not (CommonModule.Utils.ISEmpty(sharePath)) Then
+            If Not (mGlob.ISEmpty(sharePath)) Then
                 ' Single quotes in e are doubled to form the SQL literal. For example, e
                 ' "\\srv\Q'A" gives [Share Path] = '\\srv\Q''A'. The value of sharePath only
                 ' decides whether this test is added.
@@ -535,15 +535,15 @@ Partial Public Class Reports
             sharePath = GetSqlStr(e, "[Folder Path]")
 
             If ADConnectionManager.BackEndDatabase = 1 Then
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & _
-                                          DataHandlerInstance.Gstr_TableTimeStamp & "tblOrphaned-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblOrphaned-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblOrphaned-Folder].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblOrphaned-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
+                                          objDataHandler.Gstr_TableTimeStamp & "tblOrphaned-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblOrphaned-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblOrphaned-Folder].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblOrphaned-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             Else
                 GetSQL = " From [tblOrphaned-Folder], [tblOrphaned-FolderSecurity] Where [tblOrphaned-Folder].[Host Name] = [tblOrphaned-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             End If
-            If Not (CommonModule.Utils.ISEmpty(sharePath)) Then
+            If Not (mGlob.ISEmpty(sharePath)) Then
                 GetSQL = GetSQL & " And ([Share Path] = '" & Replace(e, "'", "''") & "')"
             End If
         ElseIf Sqlstr = "Report234" Then
@@ -556,16 +556,16 @@ Partial Public Class Reports
 
 
             If ADConnectionManager.BackEndDatabase = 1 Then
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & _
-                                          DataHandlerInstance.Gstr_TableTimeStamp & "tblDisabledAccount-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblDisabledAccount-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblDisabledAccount-Folder].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblDisabledAccount-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
+                                          objDataHandler.Gstr_TableTimeStamp & "tblDisabledAccount-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDisabledAccount-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDisabledAccount-Folder].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDisabledAccount-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             Else
                 GetSQL = " From [tblDisabledAccount-Folder], [tblDisabledAccount-FolderSecurity] Where [tblDisabledAccount-Folder].[Host Name] = [tblDisabledAccount-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             End If
 
-            If Not (CommonModule.Utils.ISEmpty(sharePath)) Then
+            If Not (mGlob.ISEmpty(sharePath)) Then
                 GetSQL = GetSQL & " And ([Share Path] = '" & Replace(e, "'", "''") & "')"
             End If
         ElseIf Sqlstr = "Report235" Then
@@ -577,15 +577,15 @@ Partial Public Class Reports
             sharePath = GetSqlStr(e, "[Folder Path]")
 
             If ADConnectionManager.BackEndDatabase = 1 Then
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & _
-                                          DataHandlerInstance.Gstr_TableTimeStamp & "tblDestructiveAccess-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblDestructiveAccess-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblDestructiveAccess-Folder].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblDestructiveAccess-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
+                                          objDataHandler.Gstr_TableTimeStamp & "tblDestructiveAccess-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDestructiveAccess-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDestructiveAccess-Folder].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDestructiveAccess-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             Else
                 GetSQL = " From [tblDestructiveAccess-Folder], [tblDestructiveAccess-FolderSecurity] Where [tblDestructiveAccess-Folder].[Host Name] = [tblDestructiveAccess-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             End If
-            If Not (CommonModule.Utils.ISEmpty(sharePath)) Then
+            If Not (mGlob.ISEmpty(sharePath)) Then
                 GetSQL = GetSQL & " And ([Share Path] = '" & Replace(e, "'", "''") & "')"
             End If
 
@@ -599,15 +599,15 @@ Partial Public Class Reports
 
 
             If ADConnectionManager.BackEndDatabase = 1 Then
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & _
-                                          DataHandlerInstance.Gstr_TableTimeStamp & "tblDenyAccess-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblDenyAccess-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblDenyAccess-Folder].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblDenyAccess-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
+                                          objDataHandler.Gstr_TableTimeStamp & "tblDenyAccess-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDenyAccess-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDenyAccess-Folder].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDenyAccess-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             Else
                 GetSQL = " From [tblDenyAccess-Folder], [tblDenyAccess-FolderSecurity] Where [tblDenyAccess-Folder].[Host Name] = [tblDenyAccess-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             End If
-            If Not (CommonModule.Utils.ISEmpty(sharePath)) Then
+            If Not (mGlob.ISEmpty(sharePath)) Then
                 GetSQL = GetSQL & " And ([Share Path] = '" & Replace(e, "'", "''") & "')"
             End If
 
@@ -621,15 +621,15 @@ Partial Public Class Reports
 
 
             If ADConnectionManager.BackEndDatabase = 1 Then
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & _
-                                          DataHandlerInstance.Gstr_TableTimeStamp & "tblIndirectInherited-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblIndirectInherited-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblIndirectInherited-Folder].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblIndirectInherited-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
+                                          objDataHandler.Gstr_TableTimeStamp & "tblIndirectInherited-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblIndirectInherited-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblIndirectInherited-Folder].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblIndirectInherited-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             Else
                 GetSQL = " From [tblIndirectInherited-Folder], [tblIndirectInherited-FolderSecurity] Where [tblIndirectInherited-Folder].[Host Name] = [tblIndirectInherited-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             End If
-            If Not (CommonModule.Utils.ISEmpty(sharePath)) Then
+            If Not (mGlob.ISEmpty(sharePath)) Then
                 GetSQL = GetSQL & " And ([Share Path] = '" & Replace(e, "'", "''") & "')"
             End If
 
@@ -641,15 +641,15 @@ Partial Public Class Reports
             sharePath = GetSqlStr(e, "[Folder Path]")
 
             If ADConnectionManager.BackEndDatabase = 1 Then
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & _
-                                          DataHandlerInstance.Gstr_TableTimeStamp & "tblEffectivePermissions-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblEffectivePermissions-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblEffectivePermissions-Folder].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblEffectivePermissions-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
+                                          objDataHandler.Gstr_TableTimeStamp & "tblEffectivePermissions-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblEffectivePermissions-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblEffectivePermissions-Folder].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblEffectivePermissions-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             Else
                 GetSQL = " From [tblEffectivePermissions-Folder], [tblEffectivePermissions-FolderSecurity] Where [tblEffectivePermissions-Folder].[Host Name] = [tblEffectivePermissions-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             End If
-            If Not (CommonModule.Utils.ISEmpty(sharePath)) Then
+            If Not (mGlob.ISEmpty(sharePath)) Then
                 GetSQL = GetSQL & " And ([Share Path] = '" & Replace(e, "'", "''") & "')"
             End If
         ElseIf Sqlstr = "Report239" Then
@@ -661,15 +661,15 @@ Partial Public Class Reports
 
 
             If ADConnectionManager.BackEndDatabase = 1 Then
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & _
-                                          DataHandlerInstance.Gstr_TableTimeStamp & "tblHiddenGroup-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblHiddenGroup-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblHiddenGroup-Folder].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblHiddenGroup-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
+                                          objDataHandler.Gstr_TableTimeStamp & "tblHiddenGroup-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblHiddenGroup-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblHiddenGroup-Folder].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblHiddenGroup-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             Else
                 GetSQL = " From [tblHiddenGroup-Folder], [tblHiddenGroup-FolderSecurity] Where [tblHiddenGroup-Folder].[Host Name] = [tblHiddenGroup-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             End If
-            If Not (CommonModule.Utils.ISEmpty(sharePath)) Then
+            If Not (mGlob.ISEmpty(sharePath)) Then
                 GetSQL = GetSQL & " And ([Share Path] = '" & Replace(e, "'", "''") & "')"
             End If
         ElseIf Sqlstr = "Report240" Then
@@ -682,16 +682,16 @@ Partial Public Class Reports
 
 
             If ADConnectionManager.BackEndDatabase = 1 Then
-                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName &
-                                          DataHandlerInstance.Gstr_TableTimeStamp & "tblParentFolder-FoldersFiles], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() &
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblParentFolder-FoldersFilesSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() &
-                                          DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblParentFolder-FoldersFiles].[Host Name] = [" & ADConnectionManager.GetSQLDBName() &
-                                          "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandlerInstance.Gstr_TableTaskName & DataHandlerInstance.Gstr_TableTimeStamp & "tblParentFolder-FoldersFilesSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
+                GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName &
+                                          objDataHandler.Gstr_TableTimeStamp & "tblParentFolder-FoldersFiles], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() &
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblParentFolder-FoldersFilesSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() &
+                                          objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblParentFolder-FoldersFiles].[Host Name] = [" & ADConnectionManager.GetSQLDBName() &
+                                          "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblParentFolder-FoldersFilesSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             Else
                 GetSQL = " From [tblParentFolder-FoldersFiles], [tblParentFolder-FoldersFilesSecurity] Where [tblParentFolder-FoldersFiles].[Host Name] = [tblParentFolder-FoldersFilesSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             End If
 
-            If Not (CommonModule.Utils.ISEmpty(sharePath)) Then
+            If Not (mGlob.ISEmpty(sharePath)) Then
                 GetSQL = GetSQL & " And " & sharePath
             End If
         ElseIf IsSearchReport = True Then
@@ -707,12 +707,12 @@ Partial Public Class Reports
                     ' security rows are matched on TaskName, host, folder or file name, folder or
                     ' file path, and share name. These table names have no task-name segment.
                     GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Property],[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Security]" & _
-                                         " Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Security].[TaskName]=" & CommonModule.Utils.Quotes(ReportName) & _
+                                         " Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Security].[TaskName]=" & mGlob.Quotes(ReportName) & _
                                          " And [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Property].[TaskName] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Security].[TaskName] And [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Property].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Security].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath]" & _
                                          " And [Share Name]=SecShareName "
                 Else
                     GetSQL = " From [tblFolders-PowerSearch-Property],[tblFolders-PowerSearch-Security]" & _
-                                    " Where [tblFolders-PowerSearch-Security].[TaskName]=" & CommonModule.Utils.Quotes(ReportName) & _
+                                    " Where [tblFolders-PowerSearch-Security].[TaskName]=" & mGlob.Quotes(ReportName) & _
                                     " And [tblFolders-PowerSearch-Property].[TaskName] = [tblFolders-PowerSearch-Security].[TaskName] And [tblFolders-PowerSearch-Property].[Host Name] = [tblFolders-PowerSearch-Security].[Host Name] " & _
                                     " And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath]" & _
                                     " And [Share Name]=SecShareName "
@@ -721,13 +721,13 @@ Partial Public Class Reports
             Else
                 If ADConnectionManager.BackEndDatabase = 1 Then
                     GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Property],[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security]" & _
-                                         " Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security].[TaskName]=" & CommonModule.Utils.Quotes(ReportName) & _
+                                         " Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security].[TaskName]=" & mGlob.Quotes(ReportName) & _
                                          " And [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Property].[TaskName] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security].[TaskName] And [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Property].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath]" & _
                                          " And [Share Name]=SecShareName "
                 Else
 
                     GetSQL = " From [tblFolders-AuditPowerSearch-Property],[tblFolders-AuditPowerSearch-Security]" & _
-                                     " Where [tblFolders-AuditPowerSearch-Security].[TaskName]=" & CommonModule.Utils.Quotes(ReportName) & _
+                                     " Where [tblFolders-AuditPowerSearch-Security].[TaskName]=" & mGlob.Quotes(ReportName) & _
                                      " And [tblFolders-AuditPowerSearch-Property].[TaskName] = [tblFolders-AuditPowerSearch-Security].[TaskName] And [tblFolders-AuditPowerSearch-Property].[Host Name] = [tblFolders-AuditPowerSearch-Security].[Host Name] " & _
                                   " And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath]" & _
                                   " And [Share Name]=SecShareName "

@@ -44,7 +44,7 @@ Partial Public Class Reports
 
                 ' State holds an ADO ObjectStateEnum value. 0 (closed) reads as False and skips
                 ' the loop, while an open state reads as True. con is never handed to
-                ' gUtility.Zap, which receives only strFilePath, so opening it here only confirms
+                ' mGlob.Zap, which receives only strFilePath, so opening it here only confirms
                 ' that the file can be reached.
                 If con.State Then
 
@@ -69,34 +69,34 @@ Partial Public Class Reports
                                 ' Result rows are matched on [Folder Path] and security rows on
                                 ' [SecFolderPath]. Both use the same prefix pattern, so a folder's
                                 ' results and its security entries are removed together.
-                                gUtility.Zap("[tblUserGroups-Folders]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblUserGroups-FolderSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                mGlob.Zap("[tblUserGroups-Folders]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblUserGroups-FolderSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
                                 ' The status delete also requires ReportName = r222. Status rows
                                 ' that other reports keep for the same folders are left in place.
                                 ' Every branch follows the same order: the result table, then its
                                 ' security table, then tblStatus.
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report211" Then
 
-                                gUtility.Zap("[tblFolders-UserGroups]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblFolders-UserGroups-FolderSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblFolders-UserGroups]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblFolders-UserGroups-FolderSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report210" Then
 
                                 ' File-level reports filter on [Folder/File Path] and
                                 ' [SecFolder/FilePath]. tblStatus is still filtered on [Folder
                                 ' Path].
-                                gUtility.Zap("[tblFiles-UserGroups]", strFilePath, "[Folder/File Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblFiles-UserGroups-FileSecurity]", strFilePath, "[SecFolder/FilePath] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblFiles-UserGroups]", strFilePath, "[Folder/File Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblFiles-UserGroups-FileSecurity]", strFilePath, "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report223" Then
 
-                                gUtility.Zap("[tblUserGroups-Files]", strFilePath, "[Folder/File Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblUserGroups-FileSecurity]", strFilePath, "[SecFolder/FilePath] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblUserGroups-Files]", strFilePath, "[Folder/File Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblUserGroups-FileSecurity]", strFilePath, "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report212" Then
 
@@ -104,141 +104,141 @@ Partial Public Class Reports
                                 ' differ only in which ReportName the tblStatus delete removes, so
                                 ' running either one also deletes the other's result rows under
                                 ' these folders.
-                                gUtility.Zap("[tblFiles-UserGroups]", strFilePath, "[Folder/File Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblFiles-UserGroups-FileSecurity]", strFilePath, "[SecFolder/FilePath] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblFiles-UserGroups]", strFilePath, "[Folder/File Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblFiles-UserGroups-FileSecurity]", strFilePath, "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report213" Then
 
-                                gUtility.Zap("[tblFolders-Users-FolderPermissions]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblFolders-User-FolderPermissionsSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblFolders-Users-FolderPermissions]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblFolders-User-FolderPermissionsSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report214" Then
 
-                                gUtility.Zap("[tblFolders-Users-EffectivePermissions]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblFolders-User-EffectivePermissionsSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblFolders-Users-EffectivePermissions]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblFolders-User-EffectivePermissionsSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report224" Then
 
-                                gUtility.Zap("[tblFolders-Specific-EffectivePermissions]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblFolders-Specific-EffectivePermissionsSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblFolders-Specific-EffectivePermissions]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblFolders-Specific-EffectivePermissionsSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report215" Then
 
-                                gUtility.Zap("[tblFiles-Users-EffectivePermissions]", strFilePath, "[Folder/File Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblFiles-User-EffectivePermissionsSecurity]", strFilePath, "[SecFolder/FilePath] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblFiles-Users-EffectivePermissions]", strFilePath, "[Folder/File Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblFiles-User-EffectivePermissionsSecurity]", strFilePath, "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report225" Then
 
-                                gUtility.Zap("[tblFiles-Specific-EffectivePermissions]", strFilePath, "[Folder/File Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblFiles-Specific-EffectivePermissionsSecurity]", strFilePath, "[SecFolder/FilePath] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblFiles-Specific-EffectivePermissions]", strFilePath, "[Folder/File Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblFiles-Specific-EffectivePermissionsSecurity]", strFilePath, "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report226" Then
 
-                                gUtility.Zap("[tblFolders-Users-DACFolderPermissions]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblFolders-User-DACFolderPermissionsSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblFolders-Users-DACFolderPermissions]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblFolders-User-DACFolderPermissionsSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report216" Then
 
                                 ' Report216 and Report226 share these tables. Clearing one also
                                 ' removes the other's results under the same folders; only their
                                 ' tblStatus rows stay apart, by ReportName.
-                                gUtility.Zap("[tblFolders-Users-DACFolderPermissions]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblFolders-User-DACFolderPermissionsSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblFolders-Users-DACFolderPermissions]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblFolders-User-DACFolderPermissionsSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report218" Then
-                                gUtility.Zap("tblFolders-AppliedPolicy", strFilePath, "1=2")
+                                mGlob.Zap("tblFolders-AppliedPolicy", strFilePath, "1=2")
 
                             ElseIf r222 = "Report219" Then
 
                                 ' Report219 keeps its results in three tables, so three deletes
                                 ' come before the status delete here.
-                                gUtility.Zap("[tblFolders-SOXPermissions]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblFolders-SOXUserGroups]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblFolders-SOXUserGroups-FolderSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblFolders-SOXPermissions]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblFolders-SOXUserGroups]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblFolders-SOXUserGroups-FolderSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report257" Then
-                                gUtility.Zap("[tblCompare-Folder]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblCompare-FolderSecurity]", strFilePath, "")
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & "And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblCompare-Folder]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblCompare-FolderSecurity]", strFilePath, "")
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & "And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report258" Then
-                                gUtility.Zap("[tblCompareExportFile-Folder]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblCompareExportFile-FolderSecurity]", strFilePath, "")
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & "And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblCompareExportFile-Folder]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblCompareExportFile-FolderSecurity]", strFilePath, "")
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & "And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report231" Then
-                                gUtility.Zap("[tblExplicit-Folder]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblExplicit-FolderSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblExplicit-Folder]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblExplicit-FolderSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report232" Then
-                                gUtility.Zap("[tblBrokenInheritance-Folder]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblBrokenInheritance-FolderSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblBrokenInheritance-Folder]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblBrokenInheritance-FolderSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report233" Then
-                                gUtility.Zap("[tblOrphaned-Folder]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblOrphaned-FolderSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblOrphaned-Folder]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblOrphaned-FolderSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report234" Then
-                                gUtility.Zap("[tblDisabledAccount-Folder]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblDisabledAccount-FolderSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblDisabledAccount-Folder]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblDisabledAccount-FolderSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report235" Then
-                                gUtility.Zap("[tblDestructiveAccess-Folder]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblDestructiveAccess-FolderSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblDestructiveAccess-Folder]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblDestructiveAccess-FolderSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report236" Then
-                                gUtility.Zap("[tblDenyAccess-Folder]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblDenyAccess-FolderSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblDenyAccess-Folder]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblDenyAccess-FolderSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report237" Then
-                                gUtility.Zap("[tblIndirectInherited-Folder]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblIndirectInherited-FolderSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblIndirectInherited-Folder]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblIndirectInherited-FolderSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report238" Then
-                                gUtility.Zap("[tblEffectivePermissions-Folder]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblEffectivePermissions-FolderSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblEffectivePermissions-Folder]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblEffectivePermissions-FolderSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report239" Then
-                                gUtility.Zap("[tblHiddenGroup-Folder]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblHiddenGroup-FolderSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblHiddenGroup-Folder]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblHiddenGroup-FolderSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report240" Then
-                                gUtility.Zap("[tblParentFolder-FoldersFiles]", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("[tblParentFolder-FoldersFilesSecurity]", strFilePath, "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblParentFolder-FoldersFiles]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("[tblParentFolder-FoldersFilesSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
                             End If
 
                         ElseIf IsSearchReport Then
 
                             If Not IsAuditReport Then
 
-                                gUtility.Zap("[tblFolders-PowerSearch-Property]", strFilePath, "[TaskName]=" & gUtility.Quotes(ReportName))
-                                gUtility.Zap("[tblFolders-PowerSearch-Security]", strFilePath, "[TaskName]=" & gUtility.Quotes(ReportName))
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblFolders-PowerSearch-Property]", strFilePath, "[TaskName]=" & mGlob.Quotes(ReportName))
+                                mGlob.Zap("[tblFolders-PowerSearch-Security]", strFilePath, "[TaskName]=" & mGlob.Quotes(ReportName))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             Else
 
-                                gUtility.Zap("[tblFolders-AuditPowerSearch-Property]", strFilePath, "[TaskName]=" & gUtility.Quotes(ReportName))
-                                gUtility.Zap("[tblFolders-AuditPowerSearch-Security]", strFilePath, "[TaskName]=" & gUtility.Quotes(ReportName))
-                                gUtility.Zap("tblStatus", strFilePath, "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                mGlob.Zap("[tblFolders-AuditPowerSearch-Property]", strFilePath, "[TaskName]=" & mGlob.Quotes(ReportName))
+                                mGlob.Zap("[tblFolders-AuditPowerSearch-Security]", strFilePath, "[TaskName]=" & mGlob.Quotes(ReportName))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             End If
 
@@ -270,160 +270,160 @@ Partial Public Class Reports
                                 ' prefix of "A_", a task part of "B_" and a stamp of "C_", this
                                 ' gives [A_B_C_tblUserGroups-Folders]. The brackets are needed
                                 ' because the base names contain hyphens.
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblUserGroups-Folders]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblUserGroups-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblUserGroups-Folders]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblUserGroups-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
                                 ' tblStatus carries the same prefix, task part and stamp as the
                                 ' result tables, so each such set has its own status table.
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report211" Then
 
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-UserGroups]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-UserGroups-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-UserGroups]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-UserGroups-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report223" Then
 
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblUserGroups-Files]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblUserGroups-FileSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblUserGroups-Files]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblUserGroups-FileSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report212" Then
 
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-UserGroups]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-UserGroups]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report210" Then
 
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-UserGroups]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-UserGroups]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report219" Then
 
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-SOXPermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-SOXUserGroups]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-SOXUserGroups-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-SOXPermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-SOXUserGroups]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-SOXUserGroups-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report213" Then
 
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-User-FolderPermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-User-FolderPermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report214" Then
 
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-User-EffectivePermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-User-EffectivePermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report224" Then
 
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report215" Then
 
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report225" Then
 
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report226" Then
 
                                 ' From here on, several branches build the name without
                                 ' Gstr_TableTaskName. The built name must match the table as it
                                 ' exists, so the two forms cannot be swapped between branches.
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-Users-DACFolderPermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-User-DACFolderPermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-Users-DACFolderPermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-User-DACFolderPermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report216" Then
 
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-Users-DACFolderPermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-User-DACFolderPermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-Users-DACFolderPermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-User-DACFolderPermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report218" Then
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-AppliedPolicy]", ADConnectionManager.GetSQLDBName(), "")
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-AppliedPolicy]", ADConnectionManager.GetSQLDBName(), "")
 
                             ElseIf r222 = "Report257" Then
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblCompare-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like" & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblCompare-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "")
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblCompare-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like" & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblCompare-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "")
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report258" Then
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblCompareExportFile-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like" & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblCompareExportFile-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "")
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblCompareExportFile-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like" & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblCompareExportFile-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "")
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report231" Then
 
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblExplicit-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblExplicit-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblExplicit-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblExplicit-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report232" Then
 
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblBrokenInheritance-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblBrokenInheritance-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblBrokenInheritance-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblBrokenInheritance-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report233" Then
 
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblOrphaned-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblOrphaned-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblOrphaned-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblOrphaned-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report234" Then
 
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblDisabledAccount-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblDisabledAccount-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblDisabledAccount-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblDisabledAccount-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report235" Then
 
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblDestructiveAccess-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblDestructiveAccess-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblDestructiveAccess-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblDestructiveAccess-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report236" Then
 
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblDenyAccess-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblDenyAccess-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblDenyAccess-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblDenyAccess-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report237" Then
 
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblIndirectInherited-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblIndirectInherited-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblIndirectInherited-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblIndirectInherited-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report238" Then
 
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblEffectivePermissions-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblEffectivePermissions-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblEffectivePermissions-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblEffectivePermissions-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report239" Then
 
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblHiddenGroup-Folder]", ADConnectionManager.GetSQLTablesName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblHiddenGroup-FolderSecurity]", ADConnectionManager.GetSQLTablesName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblHiddenGroup-Folder]", ADConnectionManager.GetSQLTablesName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblHiddenGroup-FolderSecurity]", ADConnectionManager.GetSQLTablesName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report240" Then
 
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblParentFolder-FoldersFiles]", ADConnectionManager.GetSQLTablesName(), "[Folder Path] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblParentFolder-FoldersFilesSecurity]", ADConnectionManager.GetSQLTablesName(), "[SecFolderPath] like " & gUtility.Quotes(strTemp))
-                                gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblParentFolder-FoldersFiles]", ADConnectionManager.GetSQLTablesName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblParentFolder-FoldersFilesSecurity]", ADConnectionManager.GetSQLTablesName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf IsSearchReport Then
                                 ' This is reached only when r222 matches none of the names above.
@@ -436,13 +436,13 @@ Partial Public Class Reports
                                     ' every later folder. The task filter uses the ReportName
                                     ' member, while the tblStatus delete still matches r222 and
                                     ' the folder pattern.
-                                    gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-PowerSearch-Property]", ADConnectionManager.GetSQLDBName(), "[TaskName]=" & gUtility.Quotes(ReportName))
-                                    gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-PowerSearch-Security]", ADConnectionManager.GetSQLDBName(), "[TaskName]=" & gUtility.Quotes(ReportName))
-                                    gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                    ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-PowerSearch-Property]", ADConnectionManager.GetSQLDBName(), "[TaskName]=" & mGlob.Quotes(ReportName))
+                                    ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-PowerSearch-Security]", ADConnectionManager.GetSQLDBName(), "[TaskName]=" & mGlob.Quotes(ReportName))
+                                    ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
                                 Else
-                                    gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Property]", ADConnectionManager.GetSQLDBName(), "[TaskName]=" & gUtility.Quotes(ReportName))
-                                    gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security]", ADConnectionManager.GetSQLDBName(), "[TaskName]=" & gUtility.Quotes(ReportName))
-                                    gUtility.ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & gUtility.Quotes(strTemp) & " And ReportName = " & gUtility.Quotes(r222))
+                                    ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Property]", ADConnectionManager.GetSQLDBName(), "[TaskName]=" & mGlob.Quotes(ReportName))
+                                    ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security]", ADConnectionManager.GetSQLDBName(), "[TaskName]=" & mGlob.Quotes(ReportName))
+                                    ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
                                 End If
                             End If
 

@@ -118,17 +118,17 @@ Partial Public Class Reports
                                 If ADConnectionManager.BackEndDatabase = 0 Then
                                     ' Status rows for this server and collection key are removed
                                     ' before the status query is built and run.
-                                    QueryInfrastructure.mMain.Zap("tblStatus", _
+                                    mGlob.Zap("tblStatus", _
                                                                   .DbName("Enumerator"), _
                                                                   "Src=" & _
-                                                                  QueryInfrastructure.mMain.Quotes("\\" & serverList(serverIndex)) & _
-                                                                  " And ReportName=" & QueryInfrastructure.mMain.Quotes(.CollectionKey()))
+                                                                  mGlob.Quotes("\\" & serverList(serverIndex)) & _
+                                                                  " And ReportName=" & mGlob.Quotes(.CollectionKey()))
                                 Else
-                                    QueryInfrastructure.mMain.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblStatus]", _
+                                    mGlob.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblStatus]", _
                                                                           .SingleSQLDbName("Enumerator"), _
                                                                           "Src=" & _
-                                                                          QueryInfrastructure.mMain.Quotes("\\" & serverList(serverIndex)) & _
-                                                                          " And ReportName=" & QueryInfrastructure.mMain.Quotes(.CollectionKey()))
+                                                                          mGlob.Quotes("\\" & serverList(serverIndex)) & _
+                                                                          " And ReportName=" & mGlob.Quotes(.CollectionKey()))
                                 End If
                                 query = String.Empty
                                 dbName = String.Empty
@@ -154,8 +154,8 @@ Partial Public Class Reports
 
                                     query = "Select [ReportStatus] " & _
                                         "from tblstatus where [Src] = " & _
-                                        QueryInfrastructure.mMain.Quotes("\\" & serverList(serverIndex)) & _
-                                        " And [ReportName] = " & QueryInfrastructure.mMain.Quotes(.CollectionKey())
+                                        mGlob.Quotes("\\" & serverList(serverIndex)) & _
+                                        " And [ReportName] = " & mGlob.Quotes(.CollectionKey())
 
                                 ElseIf ADConnectionManager.BackEndDatabase = 1 Then
 
@@ -163,8 +163,8 @@ Partial Public Class Reports
                                         "from [" & ADConnectionManager.GetSQLTablesName & _
                                         "Enumerationtblstatus] " & _
                                         "where [Src] = " & _
-                                        QueryInfrastructure.mMain.Quotes("\\" & serverList(serverIndex)) & _
-                                        " And [ReportName] = " & QueryInfrastructure.mMain.Quotes(.CollectionKey())
+                                        mGlob.Quotes("\\" & serverList(serverIndex)) & _
+                                        " And [ReportName] = " & mGlob.Quotes(.CollectionKey())
 
                                 End If
 
@@ -172,12 +172,12 @@ Partial Public Class Reports
                                     ' The empty filter clears the whole shares table for every
                                     ' server, so the read below sees only the shares just
                                     ' enumerated for this server.
-                                    QueryInfrastructure.mMain.Zap("[tblShares]", .DbName("Enumerator"), "")
+                                    mGlob.Zap("[tblShares]", .DbName("Enumerator"), "")
                                 Else
-                                    QueryInfrastructure.mMain.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblShares]", dbName, "")
+                                    mGlob.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblShares]", dbName, "")
                                 End If
 
-                                If QueryInfrastructure.mMain.HasData(query, dbName) = False Then
+                                If mGlob.HasData(query, dbName) = False Then
 
                                     pendingCount = pendingCount + 1
                                     ' The array is sized one slot past the count, so the last slot

@@ -32,9 +32,9 @@ Partial Public Class Reports
                                         ' DomainName. Stored GroupName has no prefix, and
                                         ' ServerName has no backslashes, while Src in tblStatus
                                         ' keeps the raw server string.
-                                        criteria = "DomainName = ' ' And GroupName = " & a.i.Quotes(Mid(groups(groupIndex), 3)) & " And ServerName = " & a.i.Quotes(Replace(servers(itemIndex), "\", "")) & dr(reportId)
-                                        a.i.Zap(Tables(tableIndex), .DbName("."), criteria)
-                                        a.i.Zap("tblStatus", .DbName("."), "Src=" & a.i.Quotes(servers(itemIndex)) & " And ReportName = " & a.i.Quotes(reportId & "-" & groups(groupIndex)))
+                                        criteria = "DomainName = ' ' And GroupName = " & mGlob.Quotes(Mid(groups(groupIndex), 3)) & " And ServerName = " & mGlob.Quotes(Replace(servers(itemIndex), "\", "")) & dr(reportId)
+                                        mGlob.Zap(Tables(tableIndex), .DbName("."), criteria)
+                                        mGlob.Zap("tblStatus", .DbName("."), "Src=" & mGlob.Quotes(servers(itemIndex)) & " And ReportName = " & mGlob.Quotes(reportId & "-" & groups(groupIndex)))
                                     Next tableIndex
                                 End If
                             Next itemIndex
@@ -47,9 +47,9 @@ Partial Public Class Reports
                             For itemIndex = 0 To UBound(domains)
                                 If Trim(domains(itemIndex)) <> "" Then
                                     For tableIndex = 0 To UBound(Tables)
-                                        criteria = "DomainName = " & a.i.Quotes(domains(itemIndex)) & " And GroupName = " & a.i.Quotes(Mid(groups(groupIndex), 3)) & dr(reportId)
-                                        a.i.Zap(Tables(tableIndex), .DbName("."), criteria)
-                                        a.i.Zap("tblStatus", .DbName("."), "Src=" & a.i.Quotes(domains(itemIndex)) & " And ReportName = " & a.i.Quotes(reportId & "-" & groups(groupIndex)))
+                                        criteria = "DomainName = " & mGlob.Quotes(domains(itemIndex)) & " And GroupName = " & mGlob.Quotes(Mid(groups(groupIndex), 3)) & dr(reportId)
+                                        mGlob.Zap(Tables(tableIndex), .DbName("."), criteria)
+                                        mGlob.Zap("tblStatus", .DbName("."), "Src=" & mGlob.Quotes(domains(itemIndex)) & " And ReportName = " & mGlob.Quotes(reportId & "-" & groups(groupIndex)))
                                     Next tableIndex
                                 End If
                             Next itemIndex
@@ -73,13 +73,13 @@ Partial Public Class Reports
                         serverCount = 0
                         For itemIndex = 0 To UBound(servers)
                             If Trim(servers(itemIndex)) <> "" Then
-                                statusText = "Select ReportStatus from tblStatus Where Src=" & a.i.Quotes(servers(itemIndex)) & "And ReportName Like " & a.i.Quotes(reportId & "%" & groups(groupIndex) & "%")
+                                statusText = "Select ReportStatus from tblStatus Where Src=" & mGlob.Quotes(servers(itemIndex)) & "And ReportName Like " & mGlob.Quotes(reportId & "%" & groups(groupIndex) & "%")
                                 statusFile = .DbName(".")
                                 ' Sources that already have a status row for this report and group
                                 ' are left out, so only unreported ones are queried. The row
                                 ' written later is named reportId-group, which the Like pattern
                                 ' matches.
-                                If Not (a.i.HasData(statusText, statusFile)) Then
+                                If Not (mGlob.HasData(statusText, statusFile)) Then
                                     serverCount = serverCount + 1
                                     ' The array is sized one larger than the count, so two pending
                                     ' servers give three slots with the last left Nothing. The
@@ -120,9 +120,9 @@ Partial Public Class Reports
                         domainCount = 0
                         For itemIndex = 0 To UBound(domains)
                             If Trim(domains(itemIndex)) <> "" Then
-                                statusFile = "Select ReportStatus from tblStatus Where Src=" & a.i.Quotes(domains(itemIndex)) & "And ReportName Like " & a.i.Quotes(reportId & "%" & groups(groupIndex) & "%")
+                                statusFile = "Select ReportStatus from tblStatus Where Src=" & mGlob.Quotes(domains(itemIndex)) & "And ReportName Like " & mGlob.Quotes(reportId & "%" & groups(groupIndex) & "%")
                                 statusText = .DbName(".")
-                                If Not (a.i.HasData(statusFile, statusText)) Then
+                                If Not (mGlob.HasData(statusFile, statusText)) Then
                                     domainCount = domainCount + 1
                                     ReDim Preserve domainList(domainCount)
                                     domainList(domainCount - 1) = domains(itemIndex)

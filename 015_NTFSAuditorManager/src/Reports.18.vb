@@ -29,9 +29,9 @@ Partial Public Class Reports
 			' rows. Otherwise existing rows are kept.
 			If ABForced = True Then
 				If ADConnectionManager.BackEndDatabase = DatabaseType.MicrosoftAccess Then
-					i.Zap("tblShares", CurrentPath("NTFSSAResource.ark", True), "")
+					mGlob.Zap("tblShares", CurrentPath("NTFSSAResource.ark", True), "")
 				ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.MSSQLServer Then
-					i.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "ResourcetblShares]", ADConnectionManager.GetSQLDBName(), "")
+					mGlob.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "ResourcetblShares]", ADConnectionManager.GetSQLDBName(), "")
 				End If
 			End If
 			
@@ -106,24 +106,24 @@ leave:
 					Connect = CurrentPath("NTFSSAResource.ARK", True)
 				End If
 				
-				If i.OpenConnection(adoCn, Connect) Then
-					FileName = "Select * from [tblShares] where [Host Name]=" & i.Quotes("\\" & servername)
+				If mGlob.OpenConnection(adoCn, Connect) Then
+					FileName = "Select * from [tblShares] where [Host Name]=" & mGlob.Quotes("\\" & servername)
 					'If you need to open a read only recordset, use adOpenForwardOnly
-					If i.OpenRecordSet(rsRecordSet, FileName, adoCn, i.j.adOpenForwardOnly, i.k.adLockOptimistic, i.kj09S.adUseServer) = True Then
+					If mGlob.OpenRecordSet(rsRecordSet, FileName, adoCn, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic, CursorLocationEnum.adUseServer) = True Then
 						Do While Not rsRecordSet.eof
 							sharepath.Add(rsRecordSet("Shares Path").Value)
 							rsRecordSet.MoveNext()
 						Loop
 					End If
-					i.CloseRecordset(rsRecordSet, True)
+					mGlob.CloseRecordset(rsRecordSet, True)
 				End If
-				i.CloseConnection(adoCn)
+				mGlob.CloseConnection(adoCn)
 				
 			ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.MSSQLServer Then
 				Dim sqlsr As String
 				Connect = ADConnectionManager.GetSQLDBName
 				OpenDBConnectionEx(adoCn, Connect)
-				sqlsr = "Select * from [" & ADConnectionManager.GetSQLTablesName & "ResourcetblShares] where [Host Name]=" & i.Quotes("\\" & servername)
+				sqlsr = "Select * from [" & ADConnectionManager.GetSQLTablesName & "ResourcetblShares] where [Host Name]=" & mGlob.Quotes("\\" & servername)
 				OpenRecordsetEx(adoCn, rsRecordSet, sqlsr)
 				Do While Not rsRecordSet.eof
 					sharepath.Add(rsRecordSet("Shares Path").Value)
@@ -162,24 +162,24 @@ leave:
 					Connect = CurrentPath("Enumeration.ark", True)
 				End If
 				
-				If i.OpenConnection(adoCn, Connect) Then
-					FileName = "Select * from [tblShares] where [ServerName]=" & i.Quotes("\\" & servername)
+				If mGlob.OpenConnection(adoCn, Connect) Then
+					FileName = "Select * from [tblShares] where [ServerName]=" & mGlob.Quotes("\\" & servername)
 					'If you need to open a read only recordset, use adOpenForwardOnly
-					If i.OpenRecordSet(rsRecordSet, FileName, adoCn, i.j.adOpenForwardOnly, i.k.adLockOptimistic, i.kj09S.adUseServer) = True Then
+					If mGlob.OpenRecordSet(rsRecordSet, FileName, adoCn, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic, CursorLocationEnum.adUseServer) = True Then
 						Do While Not rsRecordSet.eof
 							sharepath.Add(rsRecordSet("Share Path").Value)
 							rsRecordSet.MoveNext()
 						Loop
 					End If
-					i.CloseRecordset(rsRecordSet, True)
+					mGlob.CloseRecordset(rsRecordSet, True)
 				End If
-				i.CloseConnection(adoCn)
+				mGlob.CloseConnection(adoCn)
 				
 			ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.MSSQLServer Then
 				Dim sqlsr As String
 				Connect = ADConnectionManager.GetSQLDBName
 				OpenDBConnectionEx(adoCn, Connect)
-				sqlsr = "Select * from [" & ADConnectionManager.GetSQLTablesName & "EnumerationtblShares] where [ServerName]=" & i.Quotes("\\" & servername)
+				sqlsr = "Select * from [" & ADConnectionManager.GetSQLTablesName & "EnumerationtblShares] where [ServerName]=" & mGlob.Quotes("\\" & servername)
 				OpenRecordsetEx(adoCn, rsRecordSet, sqlsr)
 				Do While Not rsRecordSet.eof
 					sharepath.Add(rsRecordSet("Share Path").Value)

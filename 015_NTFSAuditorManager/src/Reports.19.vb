@@ -1,7 +1,6 @@
 Imports Microsoft.VisualBasic.Compatibility
 Imports NTFSSecurityManagementSuiteCommon
 
-<System.Runtime.InteropServices.ProgId("Reports_NET.Reports")> _
 Partial Public Class Reports
 
 #Region "Recursive REport Enhancement"
@@ -15,7 +14,7 @@ Partial Public Class Reports
     ''' </summary>
     Public Async Function CollectAsync(ByVal GStr_ReportID As String, ByVal WndHandle As Integer, ByVal ClearData As Boolean, ByVal DBFileNameArray As Object, ByVal GBln_IncludeShares As Boolean, ByVal GBln_IsSearch As Boolean) As Task
         Try
-            With AppGlobals
+            With objDataHandler
                 .GGrid.ColumnCount = 0
                 ' The two lists select whether folders or files are collected. An ID must appear
                 ' in exactly one of them to be routed.
@@ -88,7 +87,7 @@ Partial Public Class Reports
         Dim GArr_AclProtocol() As Object = Nothing
         Dim GObj_DataModel As Object = Nothing
 
-        With AppGlobals
+        With objDataHandler
             .GGrid.ColumnCount = 0 'Clears Enumerator Grid array.
             GObj_DB = .DbName("Enumerator")
             ' For each non-blank entry, every table in Tables is zapped with an empty condition,
@@ -119,7 +118,7 @@ Partial Public Class Reports
                                     ' The SQL status table name is built from the table prefix and
                                     ' Gstr_TableTimeStamp, so each time stamp has its own status
                                     ' table.
-                                    ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & AppGlobals.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "ReportName = " & Quotes(GStr_ReportID))
+                                    ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "ReportName = " & Quotes(GStr_ReportID))
                                 Next
                             End If
                         Next
@@ -151,7 +150,7 @@ Partial Public Class Reports
                         GStr_ReportSection = DBFileNameArray(GI) & "|" & GBln_ControlFlag & "|" & GI_AclId & "|" & GBln_IncludeShares & "|" & GBln_IncludeMember
                         ' Only the value "C" in GStr_ReportStatus is acted on below. The variable
                         ' starts empty and is not reset inside the loop.
-                        GetBuiltinReportStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportStatus, AppGlobals.Gstr_TableTaskName & AppGlobals.Gstr_TableTimeStamp)
+                        GetBuiltinReportStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportStatus, objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp)
 
                         If GBln_IncludeMember Then
                             ' The leading backslashes are removed in place, so the caller's array
@@ -312,7 +311,7 @@ Partial Public Class Reports
                 GObj_AuditorRpt.WndHandle = WndHandle
                 ' GStr_Path is joined directly to the file name, so it must end with a path
                 ' separator.
-                GObj_AuditorRpt.ErrorLogFileName = AppGlobals.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                GObj_AuditorRpt.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                 GObj_AuditorRpt.DBFileName = .DbName(".")
                 GObj_AuditorRpt.ReportID = GStr_ReportID
                 GObj_AuditorRpt.ReportStatusWndHandle = PermissionsReportStatusWindowHandle
@@ -369,10 +368,10 @@ Partial Public Class Reports
                         objBuiltinReports = New NTFSAuditorDataCom.BuiltinReports
                         objBuiltinReports.AppPath = GStr_AppPath
                         objBuiltinReports.ConnectionMGRObject = ConnectionManagerObject
-                        objBuiltinReports.ErrorLogFileName = AppGlobals.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                        objBuiltinReports.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                         objBuiltinReports.MainWindowHandle = PermissionsReportFolderNameWindowHandle
-                        objBuiltinReports.TimeStampName = AppGlobals.Gstr_TableTimeStamp
-                        objBuiltinReports.BRTaskName = AppGlobals.Gstr_TableTaskName
+                        objBuiltinReports.TimeStampName = objDataHandler.Gstr_TableTimeStamp
+                        objBuiltinReports.BRTaskName = objDataHandler.Gstr_TableTaskName
                         objBuiltinReports.IncludeErrorDetails = IncludeErrorDetails
                         objBuiltinReports.IncludeMembership = IncludeMembership
                         objBuiltinReports.IncludeSID = IncludeSID
@@ -437,13 +436,13 @@ Partial Public Class Reports
                         objBuiltinReports.AppPath = GStr_AppPath
                         objBuiltinReports.ReportId = GStr_ReportID
                         objBuiltinReports.ConnectionMGRObject = ConnectionManagerObject
-                        objBuiltinReports.ErrorLogFileName = AppGlobals.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                        objBuiltinReports.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                         objBuiltinReports.MainWindowHandle = PermissionsReportFolderNameWindowHandle
                         objBuiltinReports.IncludeErrorDetails = IncludeErrorDetails
                         objBuiltinReports.ExcludeInheritance = ExcludeInheritance
                         objBuiltinReports.IncludefilesOwner = IncludefilesOwner
-                        objBuiltinReports.TimeStampName = AppGlobals.Gstr_TableTimeStamp
-                        objBuiltinReports.BRTaskName = AppGlobals.Gstr_TableTaskName
+                        objBuiltinReports.TimeStampName = objDataHandler.Gstr_TableTimeStamp
+                        objBuiltinReports.BRTaskName = objDataHandler.Gstr_TableTaskName
                         objBuiltinReports.IncludeMembership = IncludeMembership
                         objBuiltinReports.IncludeSID = IncludeSID
                         objBuiltinReports.IncludeMember = IncludeMember
@@ -565,7 +564,7 @@ Partial Public Class Reports
         Dim GObj_DataModel As Object = Nothing
 
         Try
-            With AppGlobals
+            With objDataHandler
                 .GGrid.ColumnCount = 0 'Clears Enumerator Grid array.
                 GObj_DB = .DbName("Enumerator")
                 If ClearData Then
@@ -729,7 +728,7 @@ Partial Public Class Reports
                 If GI_RowFilter > 0 Then
                     GObj_AuditorRpt = CreateObject("NTFSSecAuditorRPT.Resources")
                     GObj_AuditorRpt.WndHandle = WndHandle
-                    GObj_AuditorRpt.ErrorLogFileName = AppGlobals.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                    GObj_AuditorRpt.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                     GObj_AuditorRpt.DBFileName = .DbName(".")
                     GObj_AuditorRpt.ReportID = GStr_ReportID
                     GObj_AuditorRpt.ReportStatusWndHandle = PermissionsReportStatusWindowHandle
@@ -772,7 +771,7 @@ Partial Public Class Reports
                             objBuiltinReports.AppPath = GStr_AppPath
                             objBuiltinReports.ReportId = GStr_ReportID
                             objBuiltinReports.ConnectionMGRObject = ConnectionManagerObject
-                            objBuiltinReports.ErrorLogFileName = AppGlobals.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                            objBuiltinReports.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                             objBuiltinReports.MainWindowHandle = PermissionsReportFolderNameWindowHandle
                             objBuiltinReports.SelectedAceTypes = SelectedAceTypes
                             objBuiltinReports.BasicPermissions = BasicPermissions
@@ -791,7 +790,7 @@ Partial Public Class Reports
                             objBuiltinReports.NotExactAccount = NotExactAccount
                             objBuiltinReports.ACLAllAccount = ACLAllAccount
                             objBuiltinReports.ACLSelectAccount = ACLSelectAccount
-                            objBuiltinReports.TimeStampName = AppGlobals.Gstr_TableTimeStamp
+                            objBuiltinReports.TimeStampName = objDataHandler.Gstr_TableTimeStamp
                             objBuiltinReports.InheritanceMode = InheritanceMode
                             objBuiltinReports.IsBasic = IsBasic
                             objBuiltinReports.SearchStartStringlist = SearchStartStringlist
@@ -852,7 +851,7 @@ Partial Public Class Reports
                             objBuiltinReports.AppPath = GStr_AppPath
                             objBuiltinReports.ReportId = GStr_ReportID
                             objBuiltinReports.ConnectionMGRObject = ConnectionManagerObject
-                            objBuiltinReports.ErrorLogFileName = AppGlobals.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                            objBuiltinReports.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                             objBuiltinReports.MainWindowHandle = PermissionsReportFolderNameWindowHandle
 
                             If WndHandle <> 0 Then
@@ -969,7 +968,7 @@ Partial Public Class Reports
         Dim GObj_DataModel As Object = Nothing
 
         Try
-            With AppGlobals
+            With objDataHandler
                 .GGrid.ColumnCount = 0 'Clears Enumerator Grid array.
                 GObj_DB = .DbName("Enumerator")
                 If ClearData Then
@@ -1156,11 +1155,11 @@ Partial Public Class Reports
                         objBuiltinReports.AppPath = GStr_AppPath
                         objBuiltinReports.ReportId = GStr_ReportID
                         objBuiltinReports.ConnectionMGRObject = ConnectionManagerObject
-                        objBuiltinReports.ErrorLogFileName = AppGlobals.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                        objBuiltinReports.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                         objBuiltinReports.MainWindowHandle = PermissionsReportFolderNameWindowHandle
                         objBuiltinReports.ReportName = ReportName
                         objBuiltinReports.IsSearchReport = IsSearchReport
-                        objBuiltinReports.TimeStampName = AppGlobals.Gstr_TableTimeStamp
+                        objBuiltinReports.TimeStampName = objDataHandler.Gstr_TableTimeStamp
                         objBuiltinReports.SearchStartStringlist = SearchStartStringlist
                         objBuiltinReports.SearchEndStringlist = SearchEndStringlist
                         objBuiltinReports.ACEType = ACEType

@@ -21,11 +21,11 @@ Partial Public Class Reports
             path = "NTFSSAMain.lst"
 
             ' On a failed open the sub exits and the caller's forestName is left unchanged.
-            If Not p.OpenConnection(adoConn, mGlob.CurrentPath(path, True)) Then Exit Sub
+            If Not mGlob.OpenConnection(adoConn, mGlob.CurrentPath(path, True)) Then Exit Sub
             ' Doubling each single quote keeps the name inside the SQL literal, so O'Neil becomes
             ' 'O''Neil'.
             domainName = "'" & Replace(domainName, "'", "''") & "'"
-            If p.OpenRecordSet(adoRs, "Select * from tblservers where [Domain Name]=" & domainName & "and [Server Type]='DC'", adoConn, p.adoOpenType.adOpenForwardOnly, p.adoLockType.adLockReadOnly, p.adoExecuteOption.adUseServer) = False Then Exit Sub
+            If mGlob.OpenRecordSet(adoRs, "Select * from tblservers where [Domain Name]=" & domainName & "and [Server Type]='DC'", adoConn, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseServer) = False Then Exit Sub
             ' Only the first DC row's host name reaches the caller.
             forestName = adoRs("Host Name").Value
 
