@@ -22,7 +22,7 @@ Partial Public Class DataHandler
         Try
             ' Only the ADO back end is upgraded. For any other ConnectionType the method returns
             ' without touching the database.
-            If ADConnectionManager.BackEndDatabase = ConnectionType.ADO Then
+            If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then
                 ' "Manager Power Search" returns before any connection is opened, so its database
                 ' gets no layout changes from this method.
                 If strModuleName = "Manager Power Search" Then Exit Sub

@@ -45,7 +45,7 @@ Partial Public Class DataHandler
                     ' Given the path rather than AObj_DB. It runs for every category in the outer
                     ' list whose file exists, before CreateAdditionalTables or any CREATE TABLE
                     ' statement.
-                    UpdateTableStructure(AStr_DBFileName, AStr_Resource)
+                    CheckNewTables(AStr_DBFileName, AStr_Resource)
 
                     ' Only this group of five stops here for an existing file. DomainList,
                     ' ServerList, Power Search, Manager Power Search, Reports and Vulnerabilities
@@ -60,7 +60,7 @@ Partial Public Class DataHandler
                                 ' when the file is first built. The create branch below calls it
                                 ' too, so new and existing files in this group both pass through
                                 ' it.
-                                CreateAdditionalTables(AObj_DB)
+                                CheckPrimaryKeyTable(AObj_DB)
                                 AObj_DB.Close()
                                 AObj_DB = Nothing
                                 ' AbCtr_DB is still True here, so an existing file in this group
@@ -76,7 +76,7 @@ Partial Public Class DataHandler
         ' directly.
         AbCtr_DB = False
         ' CreateMDB receives the same path whether or not a file already exists there.
-        If Not DbModule.MdbCreator.CreateMDB(AStr_DBFileName) Then
+        If Not CreateMDB(AStr_DBFileName) Then
             ' Failure to create the file is the only case that returns False.
             CheckDbWithCount = AbCtr_DB
             Exit Function
@@ -146,7 +146,7 @@ Continue_:
                 AObj_DB.execute("Create table [tblReportHostInputSettings] ([Domain Name] Text(255), [TaskName] Text(255), [Report Name] Text(55), [Host Input Option] Number, [Profile Name] Text(150), [Profile Type] Number)", , 128)
                 ' Called between the fixed tables and tblPrimaryKeyList. The existing-file path
                 ' calls it as well.
-                Call CreateAdditionalTables(AObj_DB)
+                Call CheckPrimaryKeyTable(AObj_DB)
                 ' Seven key columns here. The Archive category builds a table of the same name
                 ' with ten.
                 AObj_DB.execute("Create table [tblPrimaryKeyList] ([Report Name] Text(255),[Report Category] Text(255),[Key1] Text(255),[Key2] Text(255),[Key3] Text(255),[Key4] Text(255),[Key5] Text(255),[Key6] Text(255),[Key7] Text(255))", , 128)

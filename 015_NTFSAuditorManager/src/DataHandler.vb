@@ -55,7 +55,7 @@ Partial Public Class DataHandler
                     ' listed module whose file exists, including DomainList, ServerList, the two
                     ' search modules, Reports and Vulnerabilities. Those modules then carry on to
                     ' CreateMDB below.
-                    TableSync(Lstr_DbName, AStr_Resource)
+                    CheckNewTables(Lstr_DbName, AStr_Resource)
                     Select Case AStr_Resource
                         ' Only the Filter group leaves the function here. DatabaseSync works on
                         ' the already open connection, the same call the create path makes after
@@ -66,7 +66,7 @@ Partial Public Class DataHandler
                             ' now, this branch is skipped, the connection is closed below, and the
                             ' function goes on to CreateMDB as if no file had been there.
                             If Len(Trim(Dir(Lstr_DbName))) <> 0 Then
-                                DatabaseSync(Lob_Obj)
+                                CheckPrimaryKeyTable(Lob_Obj)
                                 Lob_Obj.Close()
                                 ' Releases the COM reference before the early exit, which returns
                                 ' True.
@@ -87,12 +87,12 @@ Partial Public Class DataHandler
         ' checks below ignore case, but both Select Case blocks compare using the file's Option
         ' Compare setting. A name with different casing can therefore reach an upgrade step here
         ' and still match no Case.
-        If Not objAD.CreateMDB(Lstr_DbName) Then
+        If Not CreateMDB(Lstr_DbName) Then
             ' A Permission Manager database is upgraded through ViewReportUpgradations, which
             ' receives the file path rather than a connection.
             If String.Equals("Permission Manager", AStr_Resource, StringComparison.InvariantCultureIgnoreCase) Then
-                Call ViewReportUpgradations(Lstr_DbName)
-            ElseIf String.Equals("ViewReport", AStr_Resource, StringComparison.InvariantCultureIgnoreCase) And Not IsTableExists(Lstr_DbName, "tblCAPHistory") Then
+                Call CheckNewTables(Lstr_DbName, "Permission Manager")
+            ElseIf String.Equals("ViewReport", AStr_Resource, StringComparison.InvariantCultureIgnoreCase) And Not TableExists(Lstr_DbName, "tblCAPHistory") Then
                 ' Adds tblCAPHistory to an existing ViewReport database that does not have it yet.
                 ' Its column list must stay identical to the tblCAPHistory Create in the
                 ' ViewReport case, or new and upgraded files will differ. VB's And does not
@@ -229,13 +229,13 @@ Partial Public Class DataHandler
                 ' tblPrimaryKeyList and the tables after it. This mirrors the sync done on an
                 ' existing Filter-group file near the top. Moving a Create across this call
                 ' changes which tables exist when the sync runs.
-                DatabaseSync(Lob_Obj)
+                CheckPrimaryKeyTable(Lob_Obj)
                 ' This tblPrimaryKeyList has Key1 to Key7, while the Archive module's version has
                 ' Key1 to Key10.
                 Lob_Obj.execute("Create table [tblPrimaryKeyList] ([Report Name] Text(255),[Report Category] Text(255),[Key1] Text(255),[Key2] Text(255),[Key3] Text(255),[Key4] Text(255),[Key5] Text(255),[Key6] Text(255),[Key7] Text(255))", , 128)
                 ' Here and in the Archive Case, this call comes right after tblPrimaryKeyList is
                 ' created, on the same open connection.
-                Call CollectModuleReportListFromMDB(Lob_Obj)
+                Call FillPrimaryKeyList(Lob_Obj)
                 ' tblArchiveHistory here uses [ArchiveName] without a space and has no [Exported
                 ' Date] or [Source Name]. The Archive module's version uses [Archive Name] and has
                 ' both extra columns.
@@ -492,7 +492,7 @@ Partial Public Class DataHandler
                 Lob_Obj.execute("Create table [tblArchiveHistory] ([Archive Name] Text(255),[ServerReportName] Text(255),[ExportPath] Text(255),[ReportName] Text(255),[ReportCategory] Text(255),[Exported Date] text(255),[Source Name] text(255))", , 128)
 
                 'Fix for performing partial archive,archive history has been modified by adding two columns
-                Call CollectModuleReportListFromMDB(Lob_Obj)
+                Call FillPrimaryKeyList(Lob_Obj)
 
             Case "Power Search"
                 Lob_Obj.execute("Create Table [tblSharedFoldersList] ([TaskName] Text(255), ServerName TEXT(255),  [Folder Path] memo, [Folder Level] Integer, [Include subFolders] YesNo, ReportID Text(50),[DomainName] text(255),[IsEnumerateShare] text(6))", , 128)

@@ -27,7 +27,7 @@ Partial Public Class DataHandler
 
         '   if Sql server database is used for reporting offline then exit the function and return true as no need to Insert the value
         '  because data already exist in the database
-        If ADConnectionManager.BackEndDatabase = NtfsBackEndDb.SqlServer Then Exit Function
+        If ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then Exit Function
 
         'If the event log file name is empty then exit the function and return true
         If Len(CommonEventLogFile) = 0 Then Exit Function
@@ -42,8 +42,8 @@ Partial Public Class DataHandler
         'Open the given fields of the given table (static cursor, pessimistic lock)
         recADTableName.Open("Select " & FieldDefinitions & " from " & ADTableName, ConAD, 3, 2)
 
-        Globals.Utilities.CloseRecordset(recADTableName, True)
-        Globals.Utilities.CloseConnection(ConAD)
+        mGlob.CloseRecordset(recADTableName, True)
+        mGlob.CloseConnection(ConAD)
 
         ConAD = Nothing
         recADTableName = Nothing

@@ -155,7 +155,7 @@ Partial Public Class Reports
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
             ' GetSqlStr builds a condition on the named column from e. Its result is appended
             ' below as a complete AND term.
-            sharePath = GetSqlStr(e, "[Share Path]")
+            sharePath = GetUNCFolderPathNameSQLCondition(e, "[Share Path]")
             If ADConnectionManager.BackEndDatabase = 1 Then
                 ' Folder and file reports from here on insert Gstr_TableTaskName between the
                 ' tables prefix and the timestamp. For example, database "Audit", prefix "P_",
@@ -186,7 +186,7 @@ Partial Public Class Reports
             Dim sharePath As String = ""
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
-            sharePath = GetSqlStr(e, "[Share Path]")
+            sharePath = GetUNCFolderPathNameSQLCondition(e, "[Share Path]")
             ' Unlike Report222, this report has no tblAccountsList test, so rows for every account
             ' are returned.
             If ADConnectionManager.BackEndDatabase = 1 Then
@@ -208,7 +208,7 @@ Partial Public Class Reports
             Dim sharePath As String = ""
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
-            sharePath = GetSqlStr(e, "[Share Path]")
+            sharePath = GetUNCFolderPathNameSQLCondition(e, "[Share Path]")
             If ADConnectionManager.BackEndDatabase = 1 Then
                 ' This table is queried alone, so the path condition opens the WHERE clause
                 ' instead of extending it.
@@ -230,7 +230,7 @@ Partial Public Class Reports
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
             ' This report filters on [Full Path] rather than [Share Path].
-            sharePath = GetSqlStr(e, "[Full Path]")
+            sharePath = GetUNCFolderPathNameSQLCondition(e, "[Full Path]")
 
             If ADConnectionManager.BackEndDatabase = 1 Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-SOXUserGroups], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
@@ -249,7 +249,7 @@ Partial Public Class Reports
             Dim sharePath As String = ""
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
-            sharePath = GetSqlStr(e, "[Share Path]")
+            sharePath = GetUNCFolderPathNameSQLCondition(e, "[Share Path]")
             If ADConnectionManager.BackEndDatabase = 1 Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
                                               objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
@@ -269,7 +269,7 @@ Partial Public Class Reports
             Dim sharePath As String = ""
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
-            sharePath = GetSqlStr(e, "[Share Path]")
+            sharePath = GetUNCFolderPathNameSQLCondition(e, "[Share Path]")
 
             If ADConnectionManager.BackEndDatabase = 1 Then
                 ' File reports join on [Folder/File Name] and [Folder/File Path] instead of
@@ -296,7 +296,7 @@ Partial Public Class Reports
             Dim sharePath As String = ""
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
-            sharePath = GetSqlStr(e, "[Share Path]")
+            sharePath = GetUNCFolderPathNameSQLCondition(e, "[Share Path]")
             If ADConnectionManager.BackEndDatabase = 1 Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
                                               objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
@@ -317,7 +317,7 @@ Partial Public Class Reports
             Dim sharePath As String = ""
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
-            sharePath = GetSqlStr(e, "[Share Path]")
+            sharePath = GetUNCFolderPathNameSQLCondition(e, "[Share Path]")
             If ADConnectionManager.BackEndDatabase = 1 Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions],[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-EffectivePermissionsSecurity]" & _
                          " Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions].[Host Name] =[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-EffectivePermissionsSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
@@ -334,7 +334,7 @@ Partial Public Class Reports
             Dim sharePath As String = ""
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
-            sharePath = GetSqlStr(e, "[Share Path]")
+            sharePath = GetUNCFolderPathNameSQLCondition(e, "[Share Path]")
 
             If ADConnectionManager.BackEndDatabase = 1 Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions],[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
@@ -435,7 +435,7 @@ Partial Public Class Reports
             Dim sharePath As String = ""
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
-            sharePath = GetSqlStr(e, "[Share Path]")
+            sharePath = GetUNCFolderPathNameSQLCondition(e, "[Share Path]")
             If ADConnectionManager.BackEndDatabase = 1 Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=[SecShareName]"
             Else
@@ -450,7 +450,7 @@ Partial Public Class Reports
             Dim sharePath As String = ""
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
-            sharePath = GetSqlStr(e, "[Share Path]")
+            sharePath = GetUNCFolderPathNameSQLCondition(e, "[Share Path]")
             If ADConnectionManager.BackEndDatabase = 1 Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=[SecShareName]"
             Else
@@ -486,7 +486,7 @@ Partial Public Class Reports
             Dim sharePath As String = ""
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
-            sharePath = GetSqlStr(e, "[Share Path]")
+            sharePath = GetUNCFolderPathNameSQLCondition(e, "[Share Path]")
 
             If ADConnectionManager.BackEndDatabase = 1 Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
@@ -508,7 +508,7 @@ Partial Public Class Reports
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
             ' In Reports 232 to 239, GetSqlStr only decides whether a filter applies. The test
             ' actually appended compares [Share Path] with e exactly.
-            sharePath = GetSqlStr(e, "[Folder Path]")
+            sharePath = GetUNCFolderPathNameSQLCondition(e, "[Folder Path]")
 
             If ADConnectionManager.BackEndDatabase = 1 Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
@@ -532,7 +532,7 @@ Partial Public Class Reports
             Dim sharePath As String = ""
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
-            sharePath = GetSqlStr(e, "[Folder Path]")
+            sharePath = GetUNCFolderPathNameSQLCondition(e, "[Folder Path]")
 
             If ADConnectionManager.BackEndDatabase = 1 Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
@@ -552,7 +552,7 @@ Partial Public Class Reports
             Dim sharePath As String = ""
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
-            sharePath = GetSqlStr(e, "[Folder Path]")
+            sharePath = GetUNCFolderPathNameSQLCondition(e, "[Folder Path]")
 
 
             If ADConnectionManager.BackEndDatabase = 1 Then
@@ -574,7 +574,7 @@ Partial Public Class Reports
             Dim sharePath As String = ""
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
-            sharePath = GetSqlStr(e, "[Folder Path]")
+            sharePath = GetUNCFolderPathNameSQLCondition(e, "[Folder Path]")
 
             If ADConnectionManager.BackEndDatabase = 1 Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
@@ -595,7 +595,7 @@ Partial Public Class Reports
             Dim sharePath As String = ""
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
-            sharePath = GetSqlStr(e, "[Folder Path]")
+            sharePath = GetUNCFolderPathNameSQLCondition(e, "[Folder Path]")
 
 
             If ADConnectionManager.BackEndDatabase = 1 Then
@@ -617,7 +617,7 @@ Partial Public Class Reports
             Dim sharePath As String = ""
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
-            sharePath = GetSqlStr(e, "[Folder Path]")
+            sharePath = GetUNCFolderPathNameSQLCondition(e, "[Folder Path]")
 
 
             If ADConnectionManager.BackEndDatabase = 1 Then
@@ -638,7 +638,7 @@ Partial Public Class Reports
             Dim sharePath As String = ""
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
-            sharePath = GetSqlStr(e, "[Folder Path]")
+            sharePath = GetUNCFolderPathNameSQLCondition(e, "[Folder Path]")
 
             If ADConnectionManager.BackEndDatabase = 1 Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
@@ -657,7 +657,7 @@ Partial Public Class Reports
             Dim sharePath As String = ""
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
-            sharePath = GetSqlStr(e, "[Folder Path]")
+            sharePath = GetUNCFolderPathNameSQLCondition(e, "[Folder Path]")
 
 
             If ADConnectionManager.BackEndDatabase = 1 Then
@@ -678,7 +678,7 @@ Partial Public Class Reports
             Dim sharePath As String = ""
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
-            sharePath = GetSqlStr(e, "[Share Path]")
+            sharePath = GetUNCFolderPathNameSQLCondition(e, "[Share Path]")
 
 
             If ADConnectionManager.BackEndDatabase = 1 Then
@@ -697,7 +697,7 @@ Partial Public Class Reports
         ElseIf IsSearchReport = True Then
             Dim sharePath As String = ""
             ' Search reports filter on [Folder Path].
-            sharePath = GetSqlStr(e, "[Folder Path]")
+            sharePath = GetUNCFolderPathNameSQLCondition(e, "[Folder Path]")
             ' IsAuditReport chooses the AuditPowerSearch tables over the PowerSearch tables. Both
             ' pairs are joined the same way.
             If IsAuditReport = False Then

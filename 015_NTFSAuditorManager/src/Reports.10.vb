@@ -33,7 +33,7 @@ Partial Public Class Reports
 
         Try
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.eBackEndDatabase.MS_Access Then
+            If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then
 
                 ' ADO is created late-bound here. If the ADODB.Connection class is not registered,
                 ' CreateObject throws and the Catch handles it.
@@ -248,7 +248,7 @@ Partial Public Class Reports
 
                 End If
 
-            ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.eBackEndDatabase.MS_Sql Then
+            ElseIf ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
 
                 ' Every delete below, for every folder, goes through the connection id opened
                 ' here. It stays open until the whole loop has finished.
@@ -270,160 +270,160 @@ Partial Public Class Reports
                                 ' prefix of "A_", a task part of "B_" and a stamp of "C_", this
                                 ' gives [A_B_C_tblUserGroups-Folders]. The brackets are needed
                                 ' because the base names contain hyphens.
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblUserGroups-Folders]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblUserGroups-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-Folders]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
                                 ' tblStatus carries the same prefix, task part and stamp as the
                                 ' result tables, so each such set has its own status table.
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report211" Then
 
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-UserGroups]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-UserGroups-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report223" Then
 
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblUserGroups-Files]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblUserGroups-FileSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-Files]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-FileSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report212" Then
 
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-UserGroups]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report210" Then
 
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-UserGroups]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report219" Then
 
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-SOXPermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-SOXUserGroups]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-SOXUserGroups-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-SOXPermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-SOXUserGroups]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-SOXUserGroups-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report213" Then
 
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-User-FolderPermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-FolderPermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report214" Then
 
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-User-EffectivePermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-EffectivePermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report224" Then
 
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report215" Then
 
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report225" Then
 
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report226" Then
 
                                 ' From here on, several branches build the name without
                                 ' Gstr_TableTaskName. The built name must match the table as it
                                 ' exists, so the two forms cannot be swapped between branches.
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-Users-DACFolderPermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-User-DACFolderPermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-DACFolderPermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-DACFolderPermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report216" Then
 
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-Users-DACFolderPermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-User-DACFolderPermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-DACFolderPermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-DACFolderPermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report218" Then
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-AppliedPolicy]", ADConnectionManager.GetSQLDBName(), "")
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-AppliedPolicy]", ADConnectionManager.GetSQLDBName(), "")
 
                             ElseIf r222 = "Report257" Then
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblCompare-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like" & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblCompare-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "")
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblCompare-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like" & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblCompare-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "")
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report258" Then
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblCompareExportFile-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like" & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblCompareExportFile-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "")
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblCompareExportFile-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like" & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblCompareExportFile-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "")
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report231" Then
 
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblExplicit-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblExplicit-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblExplicit-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblExplicit-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report232" Then
 
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblBrokenInheritance-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblBrokenInheritance-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblBrokenInheritance-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblBrokenInheritance-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report233" Then
 
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblOrphaned-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblOrphaned-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblOrphaned-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblOrphaned-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report234" Then
 
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblDisabledAccount-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblDisabledAccount-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDisabledAccount-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDisabledAccount-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report235" Then
 
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblDestructiveAccess-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblDestructiveAccess-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDestructiveAccess-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDestructiveAccess-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report236" Then
 
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblDenyAccess-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblDenyAccess-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDenyAccess-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDenyAccess-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report237" Then
 
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblIndirectInherited-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblIndirectInherited-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblIndirectInherited-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblIndirectInherited-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report238" Then
 
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblEffectivePermissions-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblEffectivePermissions-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblEffectivePermissions-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblEffectivePermissions-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report239" Then
 
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblHiddenGroup-Folder]", ADConnectionManager.GetSQLTablesName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblHiddenGroup-FolderSecurity]", ADConnectionManager.GetSQLTablesName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblHiddenGroup-Folder]", ADConnectionManager.GetSQLTablesName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblHiddenGroup-FolderSecurity]", ADConnectionManager.GetSQLTablesName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf r222 = "Report240" Then
 
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblParentFolder-FoldersFiles]", ADConnectionManager.GetSQLTablesName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblParentFolder-FoldersFilesSecurity]", ADConnectionManager.GetSQLTablesName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTaskName & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblParentFolder-FoldersFiles]", ADConnectionManager.GetSQLTablesName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblParentFolder-FoldersFilesSecurity]", ADConnectionManager.GetSQLTablesName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
 
                             ElseIf IsSearchReport Then
                                 ' This is reached only when r222 matches none of the names above.
@@ -436,13 +436,13 @@ Partial Public Class Reports
                                     ' every later folder. The task filter uses the ReportName
                                     ' member, while the tblStatus delete still matches r222 and
                                     ' the folder pattern.
-                                    ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-PowerSearch-Property]", ADConnectionManager.GetSQLDBName(), "[TaskName]=" & mGlob.Quotes(ReportName))
-                                    ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-PowerSearch-Security]", ADConnectionManager.GetSQLDBName(), "[TaskName]=" & mGlob.Quotes(ReportName))
-                                    ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                    ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Property]", ADConnectionManager.GetSQLDBName(), "[TaskName]=" & mGlob.Quotes(ReportName))
+                                    ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Security]", ADConnectionManager.GetSQLDBName(), "[TaskName]=" & mGlob.Quotes(ReportName))
+                                    ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
                                 Else
-                                    ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Property]", ADConnectionManager.GetSQLDBName(), "[TaskName]=" & mGlob.Quotes(ReportName))
-                                    ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security]", ADConnectionManager.GetSQLDBName(), "[TaskName]=" & mGlob.Quotes(ReportName))
-                                    ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                    ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Property]", ADConnectionManager.GetSQLDBName(), "[TaskName]=" & mGlob.Quotes(ReportName))
+                                    ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security]", ADConnectionManager.GetSQLDBName(), "[TaskName]=" & mGlob.Quotes(ReportName))
+                                    ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
                                 End If
                             End If
 
@@ -460,7 +460,7 @@ Partial Public Class Reports
             ' The exception is swallowed, and the caller gets no sign of failure. No transaction
             ' wraps the deletes, so a failure partway leaves the folders handled before it cleared
             ' and the rest untouched.
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.eBackEndDatabase.MS_Access Then
+            If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then
                 If Not (con Is Nothing) Then
                     ' Only an open connection is closed. A State of 0 means it never opened or is
                     ' already closed.
@@ -471,7 +471,7 @@ Partial Public Class Reports
 
                 con = Nothing
 
-            ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.eBackEndDatabase.MS_Sql Then
+            ElseIf ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                 ' This releases the SQL connection when a delete throws before the normal close is
                 ' reached.
                 mGlob.CloseDBConnectionEx(id)

@@ -63,13 +63,13 @@ Partial Public Class Reports
         Dim sharePath As String
         Dim shareName As String
 
-        With yqOS1
+        With objDataHandler
             .GGrid.ColumnCount = 0
             pendingCount = 0
             statusIndex = 0
 
-            yqOS1.GStr_Resource = "Reports"
-            yqOS1.GStr_Tab = "Reports-Enumeration-Shares"
+            objDataHandler.GStr_Resource = "Reports"
+            objDataHandler.GStr_Tab = "Reports-Enumeration-Shares"
 
             ' Report17 runs two passes over the same servers, the second one with the permission
             ' summary; any other report id runs the Report16 pass only.
@@ -87,8 +87,8 @@ Partial Public Class Reports
             arkInfo = CreateObject("NTFSSecSuiteSupport.ARKInfo")
 
             With arkInfo
-                .bstrInteractive = yqOS1.GStr_Interactive
-                .ErrorLogFileName = yqOS1.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                .bstrInteractive = objDataHandler.GStr_Interactive
+                .ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
             End With
             If ADConnectionManager.BackEndDatabase = 1 Then
                 ' The "where 1=2" filter opens each recordset with the table's columns but no
@@ -135,7 +135,7 @@ Partial Public Class Reports
 
                                 ' In non-interactive mode the Enumerator database or tables are
                                 ' checked before each server is used.
-                                If yqOS1.GStr_Interactive = "N" Then
+                                If objDataHandler.GStr_Interactive = "N" Then
                                     If ADConnectionManager.BackEndDatabase = 0 Then
                                         .CheckDb("Enumerator")
                                     ElseIf ADConnectionManager.BackEndDatabase = 1 Then
@@ -192,7 +192,7 @@ Partial Public Class Reports
                                 ' "srv1" in the caller's array too. The "\\" prefixes built above
                                 ' still give "\\srv1" on either pass.
                                 serverList(serverIndex) = serverList(serverIndex).ToString.TrimStart("\"c)
-                                If yqOS1.GStr_Interactive = "N" Then
+                                If objDataHandler.GStr_Interactive = "N" Then
                                     arkInfo.EnumerateObjectsEx(serverList(serverIndex), .CollectionKey(), dbName, String.Empty, String.Empty)
                                 Else
                                     ' In interactive mode the credentials are read at serverIndex,
@@ -259,7 +259,7 @@ Partial Public Class Reports
             End If
 
             ' The tab is set to the report's own name once collection ends.
-            yqOS1.GStr_Tab = "Reports-" & reportId
+            objDataHandler.GStr_Tab = "Reports-" & reportId
         End With
         reportList = Nothing
         arkInfo = Nothing

@@ -36,7 +36,7 @@ Partial Public Class Reports
             accessAllSharestable = Nothing
 
             Try
-                If ADConnectionManager.BackEndDatabase = TypeOfDatabase.msaccess Then 'for ms access DB Connectivity
+                If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then 'for ms access DB Connectivity
                     strDBName = ACEWriteHelpObj.DbName("Reports")
 
                     ' Deletes before inserting, scoped to this server and share. If the connection
@@ -95,7 +95,7 @@ Partial Public Class Reports
 
                         CloseConnection(accessAllSharesdb)
                     End If
-                ElseIf ADConnectionManager.BackEndDatabase = TypeOfDatabase.sqlserver Then
+                ElseIf ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                     strDBName = ADConnectionManager.GetSQLDBName()
 
 
@@ -186,7 +186,7 @@ Partial Public Class Reports
 
             Try
                 'For access backend
-                If ADConnectionManager.BackEndDatabase = TypeOfDatabase.msaccess Then 'for ms access DB Connectivity
+                If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then 'for ms access DB Connectivity
                     strDBName = ACEWriteHelpObj.DbName("Reports")
                     ' In this table the share column is SecShareName, not ShareName, so the delete
                     ' filter and the inserted rows must both use it.
@@ -230,7 +230,7 @@ Partial Public Class Reports
                     End If
 
                     'For SQL backend
-                ElseIf ADConnectionManager.BackEndDatabase = TypeOfDatabase.sqlserver Then
+                ElseIf ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                     strDBName = ADConnectionManager.GetSQLDBName()
 
                     ' Delete the records from the table with name tblShareSecurity.

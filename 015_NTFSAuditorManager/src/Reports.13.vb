@@ -20,7 +20,7 @@ Partial Public Class Reports
         serverList = Nothing
         domainList = Nothing
         groupList = Nothing
-        With yqOS1
+        With objDataHandler
             If clearExisting = True Then
                 If Not (IsNothing(servers)) And IsArray(servers) Then
                     For groupIndex = 0 To UBound(groups)
@@ -63,7 +63,7 @@ Partial Public Class Reports
             domainCount = 0
             reportObject = CreateObject("ARKRpt70.UsersGroups")
             reportObject.WndHandle = windowHandle
-            reportObject.ErrorLogFileName = yqOS1.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+            reportObject.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
             reportObject.DBFileName = .DbName(".")
             reportObject.ReportID = reportId
             If Not (IsNothing(servers)) And IsArray(servers) Then

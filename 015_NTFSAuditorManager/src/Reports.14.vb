@@ -92,7 +92,7 @@ Partial Public Class Reports
                     ' On SQL the table is [<tables prefix><Gstr_TableTimeStamp>tblstatus], so each
                     ' timestamped collection keeps its own status table. DeleteShareSecurityData
                     ' clears rows from the same composed name.
-                    objConn.Execute("insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & yqOS1.Gstr_TableTimeStamp & "tblstatus] ([Src], [ReportName], [ReportStatus],[ReportDate]) values('" & Replace(Convert.ToString(varSource), "'", "''") & "','" & Replace(strReport, "'", "''") & "','D','" & Replace(strReportDate, "'", "''") & "')", , 128S)
+                    objConn.Execute("insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblstatus] ([Src], [ReportName], [ReportStatus],[ReportDate]) values('" & Replace(Convert.ToString(varSource), "'", "''") & "','" & Replace(strReport, "'", "''") & "','D','" & Replace(strReportDate, "'", "''") & "')", , 128S)
                     NTFSSecurityManagementSuiteCommon.mGlob.CloseDBConnectionEx(objConn)
                 End If
             End If
@@ -123,7 +123,7 @@ Partial Public Class Reports
         strResult = ""
         strColumn = ""
         strResult = strFields
-        With yqOS1
+        With objDataHandler
             ' Tab names carry a "Reports-" prefix, so "Reports-Report5" becomes "Report5". Replace
             ' removes every occurrence, not just the leading one.
             strTab = Replace(.GStr_Tab, "Reports-", "")
@@ -166,7 +166,7 @@ Partial Public Class Reports
         Dim strResult As String = String.Empty
         strResult = strFields
         Dim strTab As String
-        With yqOS1
+        With objDataHandler
             strTab = Replace(.GStr_Tab, "Reports-", "")
             Select Case strTab
                 Case "Report1", "Report2"
@@ -197,7 +197,7 @@ Partial Public Class Reports
         ' rows give " ((AccountName like …) or (AccountName like …))", and no rows give " ()".
         Dim rsConfig As Object = CreateObject("ADODB.Recordset")
         Dim objConn As Object = CreateObject("ADODB.Connection")
-        objConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & yqOS1.DbName("Reports"))
+        objConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objDataHandler.DbName("Reports"))
         rsConfig.Open("Select detail from tblReportConfig where detail <> null", objConn, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
         Dim strFilter As String = " ("
         Do Until rsConfig.EOF
@@ -219,7 +219,7 @@ Partial Public Class Reports
     ''' True only for Report16, Report114, Report17 and Report318.
     ''' </summary>
     Public Function MergeColumn2() As Boolean
-        With yqOS1
+        With objDataHandler
             Select Case Replace(.GStr_Tab, "Reports-", "")
                 Case "Report16", "Report114", "Report17", "Report318"
                     Return True
@@ -253,19 +253,19 @@ Partial Public Class Reports
         ' leave From exactly as passed in. Rows whose OSType starts with "Error" are kept even
         ' when that OS type is not selected, so failed servers still appear. Report2 has no OS
         ' filter.
-        If String.Equals(Replace(yqOS1.GStr_Tab, "Reports-", ""), "Report2") Then
+        If String.Equals(Replace(objDataHandler.GStr_Tab, "Reports-", ""), "Report2") Then
             From = ""
             From = " From tblOSDetails,tblDomainMaster Where tblOSDetails.DomainName = tblDomainMaster.DomainName " & _
             " And tblOSDetails.ServerName = tblDomainMaster.ServerName " & _
             " And tblOSDetails.ServerName in " & _
             " (Select detail1 from tblReportConfig Where detail1 <> null)"
-        ElseIf String.Equals(Replace(yqOS1.GStr_Tab, "Reports-", ""), "Report3") Then
+        ElseIf String.Equals(Replace(objDataHandler.GStr_Tab, "Reports-", ""), "Report3") Then
             From = ""
             From = " From tblDomainMaster Where ServerName in " & _
                     "(Select detail1 from tblReportConfig where detail1 is not null) " & _
                     "And ( OSType in (select name from tblReportConfig where name is not null) " & _
                     "or OSType like 'Error%')"
-        ElseIf String.Equals(Replace(yqOS1.GStr_Tab, "Reports-", ""), "Report5") Then
+        ElseIf String.Equals(Replace(objDataHandler.GStr_Tab, "Reports-", ""), "Report5") Then
             From = ""
             From = " From tblAppServers,tblDomainMaster Where tblAppServers.DomainName = tblDomainMaster.DomainName " & _
             " And tblAppServers.ServerName = tblDomainMaster.ServerName " & _
@@ -273,7 +273,7 @@ Partial Public Class Reports
             " or OSType like 'Error%')" & _
             " And tblAppServers.ServerName in " & _
             " (Select detail1 from tblReportConfig Where detail1 <> null)"
-        ElseIf String.Equals(Replace(yqOS1.GStr_Tab, "Reports-", ""), "Report6") Then
+        ElseIf String.Equals(Replace(objDataHandler.GStr_Tab, "Reports-", ""), "Report6") Then
             From = ""
             From = " From tblService,tblDomainMaster Where tblService.DomainName = tblDomainMaster.DomainName " & _
             " And tblService.ServerName = tblDomainMaster.ServerName" & _
@@ -281,7 +281,7 @@ Partial Public Class Reports
             " or OSType like 'Error%')" & _
             " And tblService.ServerName in" & _
             " (Select detail1 from tblReportConfig Where detail1 <> null)"
-        ElseIf String.Equals(Replace(yqOS1.GStr_Tab, "Reports-", ""), "Report7") Then
+        ElseIf String.Equals(Replace(objDataHandler.GStr_Tab, "Reports-", ""), "Report7") Then
             From = ""
             ' Report7 also requires the AuditStatus to be selected in detail or to start with
             ' "Error".
@@ -400,8 +400,8 @@ Partial Public Class Reports
                     For lngCount = 0 To UBound(varServers)
                         If Not Trim$(varServers(lngCount)) = "" Then
                             strWkgGrpCriteria = ("DomainName = ' ' And ServerName = " & Quotes(Replace$(varServers(lngCount), "\", "")))
-                            ZapSQLTable("[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & yqOS1.Gstr_TableTimeStamp & "tblShare]", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), strWkgGrpCriteria)
-                            ZapSQLTable("[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & yqOS1.Gstr_TableTimeStamp & "tblStatus]", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Src=" & Quotes(varServers(lngCount)) & " And ReportName Like " & Quotes("Report16%"))
+                            ZapSQLTable("[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare]", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), strWkgGrpCriteria)
+                            ZapSQLTable("[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Src=" & Quotes(varServers(lngCount)) & " And ReportName Like " & Quotes("Report16%"))
                         End If
                     Next
                 End If
@@ -435,8 +435,8 @@ Partial Public Class Reports
                     For lngCount = 0 To UBound(varServers)
                         If Not Trim$(varServers(lngCount)) = "" Then
                             strDomCriteria = ("DomainName = " & Quotes(Replace$(varServers(lngCount), "\", "")))
-                            ZapSQLTable("[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & yqOS1.Gstr_TableTimeStamp & "tblShare]", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), strDomCriteria)
-                            ZapSQLTable("[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & yqOS1.Gstr_TableTimeStamp & "tblStatus]", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Src=" & Quotes(varServers(lngCount)) & " And ReportName Like " & Quotes("Report16%"))
+                            ZapSQLTable("[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare]", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), strDomCriteria)
+                            ZapSQLTable("[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Src=" & Quotes(varServers(lngCount)) & " And ReportName Like " & Quotes("Report16%"))
                         End If
                     Next
                 End If

@@ -49,7 +49,7 @@ Partial Public Class Reports
         NTFSSecurityManagementReport = New BuiltinReports
         strPreviousScan = String.Empty
         arrDomainNames = Nothing
-        With yqOS1
+        With objDataHandler
             .GGrid.ColumnCount = 0
             strEnumerator = .DbName("Enumerator")
 
@@ -236,12 +236,12 @@ Partial Public Class Reports
                     NTFSSecurityManagementReport.ReportId = reportID
                     NTFSSecurityManagementReport.ConnectionMGRObject = p10BaZ
 
-                    NTFSSecurityManagementReport.ErrorLogFileName = yqOS1.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                    NTFSSecurityManagementReport.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                     NTFSSecurityManagementReport.MainWindowHandle = PermissionsReportFolderNameWindowHandle
                     NTFSSecurityManagementReport.ReportName = ReportName
                     NTFSSecurityManagementReport.IsSearchReport = IsSearchReport
 
-                    NTFSSecurityManagementReport.TimeStampName = yqOS1.Gstr_TableTimeStamp
+                    NTFSSecurityManagementReport.TimeStampName = objDataHandler.Gstr_TableTimeStamp
                     NTFSSecurityManagementReport.SearchStartStringlist = SearchStartStringlist
                     NTFSSecurityManagementReport.SearchEndStringlist = SearchEndStringlist
                     NTFSSecurityManagementReport.ACEType = ACEType

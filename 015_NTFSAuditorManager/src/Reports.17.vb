@@ -16,14 +16,14 @@ Partial Public Class Reports
         Dim RS As Object = Nothing
         Dim strSQL As String = String.Empty
 
-        If ADConnectionManager.BackEnddatabase = BackEnd.msAccess Then
+        If ADConnectionManager.BackEnddatabase = backendDatabase.MSAccess Then
             'Open A Connection With Database
 
-            If LocalDataStore.OpenConnection(Conn, dbPath) Then
+            If mGlob.OpenConnection(Conn, dbPath) Then
                 strSQL = "SELECT * FROM [tblFolderPermReportLevelOptions]" & " " & _
-                "WHERE [ReportID] = " & LocalDataStore.Quotes(reportId)
+                "WHERE [ReportID] = " & mGlob.Quotes(reportId)
 
-                If LocalDataStore.OpenRecordSet(RS, strSQL, Conn, LocalDataStore.CursorType.adOpenForwardOnly, LocalDataStore.LockType.adLockReadOnly, LocalDataStore.CommandType.adUseServer) Then
+                If mGlob.OpenRecordSet(RS, strSQL, Conn, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseServer) Then
                     ' Only the first matching row is read. Any further rows for the same report
                     ' are ignored.
                     If Not RS.EOF Then
@@ -31,20 +31,20 @@ Partial Public Class Reports
                         includeFiles = IIf(RS("Include Files").Value = "Y", True, False)
                         includeMember = IIf(RS("Include Member").Value = "Y", True, False)
                     End If
-                    LocalDataStore.CloseRecordset(RS, True)
+                    mGlob.CloseRecordset(RS, True)
                 End If
 
                 'Close The Connection Object
-                LocalDataStore.CloseConnection(Conn)
+                mGlob.CloseConnection(Conn)
             End If
-        ElseIf ADConnectionManager.BackEnddatabase = BackEnd.MSSQL Then
+        ElseIf ADConnectionManager.BackEnddatabase = backendDatabase.SQLServer Then
             'Open A Connection With Database
             If mGlob.OpenDBConnectionEx(Conn, dbPath) Then
                 ' On SQL Server the table name is the tables-name prefix, task name and timestamp
                 ' joined with no separator in front of the base name. For example, parts "A", "B"
                 ' and "C" give [ABCtblFolderPermReportLevelOptions].
-                strSQL = "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & yqOS1.Gstr_TableTaskName & yqOS1.Gstr_TableTimeStamp & "tblFolderPermReportLevelOptions]" & " " & _
-                    " WHERE [ReportID] = " & LocalDataStore.Quotes(reportId)
+                strSQL = "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolderPermReportLevelOptions]" & " " & _
+                    " WHERE [ReportID] = " & mGlob.Quotes(reportId)
 
 
                 If mGlob.OpenRecordsetEx(Conn, RS, strSQL) Then
@@ -61,7 +61,7 @@ Partial Public Class Reports
 ' Both normal completion and errors reach this block. The State checks skip objects that are
 ' already closed.
 PropertiesError:
-        If ADConnectionManager.BackEnddatabase = BackEnd.msAccess Then
+        If ADConnectionManager.BackEnddatabase = backendDatabase.MSAccess Then
             If Not (RS Is Nothing) Then
                 If RS.State Then RS.Close()
             End If
@@ -70,7 +70,7 @@ PropertiesError:
             End If
             Conn = Nothing
             RS = Nothing
-        ElseIf ADConnectionManager.BackEnddatabase = BackEnd.mssql Then
+        ElseIf ADConnectionManager.BackEnddatabase = backendDatabase.SQLServer Then
             mGlob.CloseRecordsetEx(RS)
             mGlob.CloseDBConnectionEx(Conn)
         End If
@@ -97,14 +97,14 @@ PropertiesError:
         subFolderLevels = 0
         suffixValue = String.Empty
 
-        If ADConnectionManager.BackEnddatabase = BackEnd.msAccess Then
+        If ADConnectionManager.BackEnddatabase = backendDatabase.MSAccess Then
             'Open A Connection With Database
 
-            If LocalDataStore.OpenConnection(Conn, dbPath) Then
+            If mGlob.OpenConnection(Conn, dbPath) Then
                 strSQL = "SELECT * FROM [tblVulnerabilitiesFolderLevels]" & " " & _
-                "WHERE [Folder Path] = " & LocalDataStore.Quotes(folderPath) & " AND [ReportID] = " & LocalDataStore.Quotes(reportId)
+                "WHERE [Folder Path] = " & mGlob.Quotes(folderPath) & " AND [ReportID] = " & mGlob.Quotes(reportId)
 
-                If LocalDataStore.OpenRecordSet(RS, strSQL, Conn, LocalDataStore.CursorType.adOpenForwardOnly, LocalDataStore.LockType.adLockReadOnly, LocalDataStore.CommandType.adUseServer) Then
+                If mGlob.OpenRecordSet(RS, strSQL, Conn, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseServer) Then
                     If Not RS.EOF Then
                         ' Fields are converted through late binding in this order. If a conversion
                         ' fails partway, the earlier outputs keep the values read and the later
@@ -118,19 +118,19 @@ PropertiesError:
                         subFolderLevels = RS("Sub-Folder Levels").Value
                         suffixValue = RS("Suffix Value").Value
                     End If
-                    LocalDataStore.CloseRecordset(RS, True)
+                    mGlob.CloseRecordset(RS, True)
                 End If
 
                 'Close The Connection Object
-                LocalDataStore.CloseConnection(Conn)
+                mGlob.CloseConnection(Conn)
             End If
-        ElseIf ADConnectionManager.BackEnddatabase = BackEnd.MSSQL Then
+        ElseIf ADConnectionManager.BackEnddatabase = backendDatabase.SQLServer Then
             'Open A Connection With Database
             If mGlob.OpenDBConnectionEx(Conn, dbPath) Then
                 ' Uses the same prefixed table naming as the other SQL Server queries, so the
                 ' prefix parts must match the tables the task created.
-                strSQL = "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & yqOS1.Gstr_TableTaskName & yqOS1.Gstr_TableTimeStamp & "tblVulnerabilitiesFolderLevels]" & " " & _
-                " WHERE [Folder Path] = " & LocalDataStore.Quotes(folderPath) & " AND [ReportID] = " & LocalDataStore.Quotes(reportId)
+                strSQL = "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblVulnerabilitiesFolderLevels]" & " " & _
+                " WHERE [Folder Path] = " & mGlob.Quotes(folderPath) & " AND [ReportID] = " & mGlob.Quotes(reportId)
 
                 If mGlob.OpenRecordsetEx(Conn, RS, strSQL) Then
                     If Not RS.EOF Then
@@ -148,7 +148,7 @@ PropertiesError:
         End If
 
 PropertiesError:
-        If ADConnectionManager.BackEnddatabase = BackEnd.msAccess Then
+        If ADConnectionManager.BackEnddatabase = backendDatabase.MSAccess Then
             If Not (RS Is Nothing) Then
                 If RS.state Then RS.Close()
             End If
@@ -159,7 +159,7 @@ PropertiesError:
 
             Conn = Nothing
             RS = Nothing
-        ElseIf ADConnectionManager.BackEnddatabase = BackEnd.mssql Then
+        ElseIf ADConnectionManager.BackEnddatabase = backendDatabase.SQLServer Then
             mGlob.CloseRecordsetEx(RS)
             mGlob.CloseDBConnectionEx(Conn)
         End If
@@ -185,21 +185,21 @@ PropertiesError:
         subFolderLevels = 0
         suffixValue = String.Empty
 
-        If ADConnectionManager.BackEnddatabase = BackEnd.msAccess Then
+        If ADConnectionManager.BackEnddatabase = backendDatabase.MSAccess Then
             'Open A Connection With Database
 
-            If LocalDataStore.OpenConnection(Conn, dbPath) Then
+            If mGlob.OpenConnection(Conn, dbPath) Then
                 ' For search reports the reportId argument is matched against the TaskName column
                 ' instead of ReportID.
                 If IsSearchReport = True Then
                     strSQL = "SELECT * FROM [tblFolderLevelsBR]" & " " & _
-                    "WHERE [Folder Path] = " & LocalDataStore.Quotes(folderPath) & " AND [TaskName] = " & LocalDataStore.Quotes(reportId)
+                    "WHERE [Folder Path] = " & mGlob.Quotes(folderPath) & " AND [TaskName] = " & mGlob.Quotes(reportId)
                 Else
                     strSQL = "SELECT * FROM [tblFolderLevelsBR]" & " " & _
-                    "WHERE [Folder Path] = " & LocalDataStore.Quotes(folderPath) & " AND [ReportID] = " & LocalDataStore.Quotes(reportId)
+                    "WHERE [Folder Path] = " & mGlob.Quotes(folderPath) & " AND [ReportID] = " & mGlob.Quotes(reportId)
                 End If
 
-                If LocalDataStore.OpenRecordSet(RS, strSQL, Conn, LocalDataStore.CursorType.adOpenForwardOnly, LocalDataStore.LockType.adLockReadOnly, LocalDataStore.CommandType.adUseServer) Then
+                If mGlob.OpenRecordSet(RS, strSQL, Conn, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseServer) Then
                     If Not RS.EOF Then
                         includeUpto = RS("Include Upto").Value
                         includeOnlyOn = RS("Include OnlyOn").Value
@@ -208,24 +208,24 @@ PropertiesError:
                         subFolderLevels = RS("Sub-Folder Levels").Value
                         suffixValue = RS("Suffix Value").Value
                     End If
-                    LocalDataStore.CloseRecordset(RS, True)
+                    mGlob.CloseRecordset(RS, True)
                 End If
 
                 'Close The Connection Object
-                LocalDataStore.CloseConnection(Conn)
+                mGlob.CloseConnection(Conn)
             End If
-        ElseIf ADConnectionManager.BackEnddatabase = BackEnd.MSSQL Then
+        ElseIf ADConnectionManager.BackEnddatabase = backendDatabase.SQLServer Then
 
             'Open A Connection With Database
             If mGlob.OpenDBConnectionEx(Conn, dbPath) Then
                 ' Must use the same key choice as the local file database branch, so that both
                 ' back ends return the same row.
                 If IsSearchReport = True Then
-                    strSQL = "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & yqOS1.Gstr_TableTaskName & yqOS1.Gstr_TableTimeStamp & "tblFolderLevelsBR]" & " " & _
-                            " WHERE [Folder Path] = " & LocalDataStore.Quotes(folderPath) & " AND [TaskName] = " & LocalDataStore.Quotes(reportId)
+                    strSQL = "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolderLevelsBR]" & " " & _
+                            " WHERE [Folder Path] = " & mGlob.Quotes(folderPath) & " AND [TaskName] = " & mGlob.Quotes(reportId)
                 Else
-                    strSQL = "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & yqOS1.Gstr_TableTaskName & yqOS1.Gstr_TableTimeStamp & "tblFolderLevelsBR]" & " " & _
-                            " WHERE [Folder Path] = " & LocalDataStore.Quotes(folderPath) & " AND [ReportID] = " & LocalDataStore.Quotes(reportId)
+                    strSQL = "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolderLevelsBR]" & " " & _
+                            " WHERE [Folder Path] = " & mGlob.Quotes(folderPath) & " AND [ReportID] = " & mGlob.Quotes(reportId)
                 End If
 
                 If mGlob.OpenRecordsetEx(Conn, RS, strSQL) Then
@@ -244,7 +244,7 @@ PropertiesError:
         End If
 
 PropertiesError:
-        If ADConnectionManager.BackEnddatabase = BackEnd.msAccess Then
+        If ADConnectionManager.BackEnddatabase = backendDatabase.MSAccess Then
             If Not (RS Is Nothing) Then
                 If RS.state Then RS.Close()
             End If
@@ -255,7 +255,7 @@ PropertiesError:
 
             Conn = Nothing
             RS = Nothing
-        ElseIf ADConnectionManager.BackEnddatabase = BackEnd.mssql Then
+        ElseIf ADConnectionManager.BackEnddatabase = backendDatabase.SQLServer Then
             mGlob.CloseRecordsetEx(RS)
             mGlob.CloseDBConnectionEx(Conn)
         End If

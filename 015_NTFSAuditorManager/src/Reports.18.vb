@@ -19,35 +19,35 @@ Partial Public Class Reports
 		Dim strpassword As String
 		Dim sharepaths As New List(Of String)
 		Try
-			If ADConnectionManager.BackEndDatabase = DatabaseType.MicrosoftAccess Then
-				yqOS1.CheckDb("Resources")
-			ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.MSSQLServer Then
-				yqOS1.CheckSQLDBTables("Resources")
+			If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then
+				objDataHandler.CheckDb("Resources")
+			ElseIf ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
+				objDataHandler.CheckSQLDBTables("Resources")
 			End If
 
 			' A forced run empties the shares table first, so the read-back holds only this run's
 			' rows. Otherwise existing rows are kept.
 			If ABForced = True Then
-				If ADConnectionManager.BackEndDatabase = DatabaseType.MicrosoftAccess Then
+				If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then
 					mGlob.Zap("tblShares", CurrentPath("NTFSSAResource.ark", True), "")
-				ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.MSSQLServer Then
+				ElseIf ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
 					mGlob.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "ResourcetblShares]", ADConnectionManager.GetSQLDBName(), "")
 				End If
 			End If
 			
-			With yqOS1
+			With objDataHandler
 				arkInfo = CreateObject("NTFSSecSuiteSupport.ARKInfo", "")
 				arkInfo.ErrorLogFileName = CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
 				arkInfo.bstrInteractive = .GStr_Interactive
 				
-				If ADConnectionManager.BackEndDatabase = DatabaseType.MSSQLServer Then
+				If ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
 					' "where 1=2" returns no rows. The recordset is opened only to hand the helper
 					' a connection to the shares table. If it cannot be opened, no enumeration
 					' happens and an empty list is returned.
 					If GetSQLRecordSet(connectionRecordSet, sqlRecordSet, ADConnectionManager.GetSQLDBName(), "Select * from [" & ADConnectionManager.GetSQLTablesName & "ResourcetblShares] where 1=2") = False Then GoTo leave
 					arkInfo.IsMDB = False
 					arkInfo.rsSQLConnct = sqlRecordSet
-				ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.MicrosoftAccess Then
+				ElseIf ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then
 					arkInfo.IsMDB = True
 				End If
 				
@@ -66,10 +66,10 @@ Partial Public Class Reports
 
 				' Access takes the Resources database name and SQL Server the single SQL database
 				' name. The helper writes the shares there rather than returning them.
-				arkInfo.GetSharesInComputer(servername, strUserName, strpassword, IIf(ADConnectionManager.BackEndDatabase = DatabaseType.MicrosoftAccess, .DbName("Resources"), .SingleSQLDbName("Resources")))
+				arkInfo.GetSharesInComputer(servername, strUserName, strpassword, IIf(ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess, .DbName("Resources"), .SingleSQLDbName("Resources")))
 				' Closed only after the helper has finished with it, and before the table is read
 				' back.
-				If ADConnectionManager.BackEndDatabase = DatabaseType.MSSQLServer Then
+				If ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
 					CloseRecordsetEx(sqlRecordSet)
 				End If
 				' The list is filled from the database that the helper has just written.
@@ -94,14 +94,14 @@ leave:
 			adoCn = Nothing
 			rsRecordSet = Nothing
 			
-			If ADConnectionManager.BackEndDatabase = DatabaseType.MicrosoftAccess Then
+			If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then
 				adoCn = CreateObject("ADODB.Connection", "")
 				rsRecordSet = CreateObject("ADODB.Recordset", "")
 				
 				' Non-interactive runs use the configured database; interactive runs use the file
 				' in the current path.
-				If yqOS1.GStr_Interactive = "N" Then
-					Connect = yqOS1.DbName("Resources")
+				If objDataHandler.GStr_Interactive = "N" Then
+					Connect = objDataHandler.DbName("Resources")
 				Else
 					Connect = CurrentPath("NTFSSAResource.ARK", True)
 				End If
@@ -119,7 +119,7 @@ leave:
 				End If
 				mGlob.CloseConnection(adoCn)
 				
-			ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.MSSQLServer Then
+			ElseIf ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
 				Dim sqlsr As String
 				Connect = ADConnectionManager.GetSQLDBName
 				OpenDBConnectionEx(adoCn, Connect)
@@ -152,12 +152,12 @@ leave:
 			adoCn = Nothing
 			rsRecordSet = Nothing
 			
-			If ADConnectionManager.BackEndDatabase = DatabaseType.MicrosoftAccess Then
+			If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then
 				adoCn = CreateObject("ADODB.Connection", "")
 				rsRecordSet = CreateObject("ADODB.Recordset", "")
 				
-				If yqOS1.GStr_Interactive = "N" Then
-					Connect = yqOS1.DbName("Enumerator")
+				If objDataHandler.GStr_Interactive = "N" Then
+					Connect = objDataHandler.DbName("Enumerator")
 				Else
 					Connect = CurrentPath("Enumeration.ark", True)
 				End If
@@ -175,7 +175,7 @@ leave:
 				End If
 				mGlob.CloseConnection(adoCn)
 				
-			ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.MSSQLServer Then
+			ElseIf ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
 				Dim sqlsr As String
 				Connect = ADConnectionManager.GetSQLDBName
 				OpenDBConnectionEx(adoCn, Connect)

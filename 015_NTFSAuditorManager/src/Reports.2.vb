@@ -9,7 +9,6 @@ Partial Public Class Reports
 	''' <summary>
 	''' Supplies GStr_Tab, which selects the report for the criteria and caption properties.
 	''' </summary>
-	Private yqOS1 As DataHandler
 	
 #Region "NAME-DESCRIPTION-CRITERIA1-CRITERIA2 SELECTION"
 
@@ -116,7 +115,7 @@ Partial Public Class Reports
 	''' <summary>
 	''' Builds a readable filter text such as "( User Type = a OR User Type = b ) AND ( Account
 	''' Status = c )", with each value wrapped by Quotes. The report ID is taken from strReportID,
-	''' but both captions are read from yqOS1.GStr_Tab. The two must name the same report, or the
+	''' but both captions are read from objDataHandler.GStr_Tab. The two must name the same report, or the
 	''' text pairs one report's values with another's caption.
 	''' </summary>
 	Public ReadOnly Property GetCriteriaDescription(ByVal strReportID As Object, ByVal varCriteria1 As Object, Optional ByVal varCriteria2 As Object = Nothing, Optional ByVal blnDefaultCriteria As Object = True) As String
@@ -222,7 +221,7 @@ Partial Public Class Reports
 		Get
 			Dim arrstrCriteria1() As String = Nothing
 
-			With yqOS1
+			With objDataHandler
 				' The tab name with "Reports-" removed must equal a report ID such as "Report4".
 				' An unmatched name leaves the array unset.
 				Select Case Replace(.GStr_Tab, "Reports-", "")
@@ -333,7 +332,7 @@ Partial Public Class Reports
 		Get
 			Dim arrstrCriteria2() As String = Nothing
 
-			With yqOS1
+			With objDataHandler
 				Select Case Replace(.GStr_Tab, "Reports-", "")
 					Case "Report4" 'DOMAIN CONTROLLERS
 						ReDim arrstrCriteria2(1)
@@ -405,7 +404,7 @@ Partial Public Class Reports
 		Get
 			Dim strCriteria1Caption As String
 
-			With yqOS1
+			With objDataHandler
 				Select Case Replace(.GStr_Tab, "Reports-", "")
 
 					Case "Report1" 'DOMAIN
@@ -459,7 +458,7 @@ Partial Public Class Reports
 			Dim strCriteria2Caption As String
 
 			strCriteria2Caption = ""
-			With yqOS1
+			With objDataHandler
 				Select Case Replace(.GStr_Tab, "Reports-", "")
 					Case "Report4" 'DOMAIN CONTROLLERS
 						strCriteria2Caption = "Domain Controller type:"

@@ -27,12 +27,12 @@ Partial Public Class Reports
 			' The key is the tab name with every "Reports-" removed, so "Reports-Report16" becomes
 			' "Report16". Matching is exact and case-sensitive, and any key not listed below lands
 			' in Case Else.
-			Select Case Replace(yqOS1.GStr_Tab, "Reports-", "")
+			Select Case Replace(objDataHandler.GStr_Tab, "Reports-", "")
 
 				Case "Report16"
 					' Access needs iif and & to join the text, while SQL Server needs CASE and +.
 					' For example, DomainName "CORP" and ServerName "FS01" give "CORP\FS01".
-					If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseObject.Access Then
+					If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then
 						Return "iif([DomainName] =' ', [ServerName] , [DomainName] & '\' & [ServerName]) As [Domain/Server], [ShareName],[Path], [MaximumUses], [Comment]"
 					Else
 						' When DomainName is empty, only ServerName is shown, for example "FS01".
@@ -40,7 +40,7 @@ Partial Public Class Reports
 					End If
 
 				Case "Report17"
-					If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseObject.Access Then
+					If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then
 						' The names are qualified with tblShare so they bind to the share table
 						' even if the query reads other tables that carry the same column names.
 						Return "iif(tblShare.[DomainName] =' ', tblShare.[ServerName] , tblShare.[DomainName] & '\' & tblShare.[ServerName])as [Domain/Server], [ShareName],[Path], [UserName], [Access Type], [Security], [MaximumUses], [Comment]"
@@ -49,7 +49,7 @@ Partial Public Class Reports
 						' [GetSQLDBName].dbo.[GetSQLTablesName + Gstr_TableTimeStamp +
 						' "tblShare"]. If only one of the four copies changes, the CASE reads a
 						' different table from the rest.
-						Return " (Select Case when ([" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & yqOS1.Gstr_TableTimeStamp & "tblShare].[DomainName]='') THEN [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & yqOS1.Gstr_TableTimeStamp & "tblShare].[ServerName] else [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & yqOS1.Gstr_TableTimeStamp & "tblShare].[DomainName] + '\'+ [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & yqOS1.Gstr_TableTimeStamp & "tblShare].[ServerName] END )as [Domain/Server], [ShareName],[Path], [UserName], [Access Type],[Security], [MaximumUses], [Comment]"
+						Return " (Select Case when ([" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare].[DomainName]='') THEN [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare].[ServerName] else [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare].[DomainName] + '\'+ [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare].[ServerName] END )as [Domain/Server], [ShareName],[Path], [UserName], [Access Type],[Security], [MaximumUses], [Comment]"
 
 					End If
 				Case "Report222"

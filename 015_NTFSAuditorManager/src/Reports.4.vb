@@ -5,10 +5,9 @@ Imports Pelvera.Common.FileInformation
 
 Partial Public Class Reports
 
-    Private pobj_DataHandler As DataHandler
     ''' <summary>
-    ''' Name passed to mf_FromClause by every query property. It is read separately from
-    ''' pobj_DataHandler.GStr_Tab, which picks ordering and grouping.
+    ''' Name read by every query property. The FROM clause comes from GetSQL, which, like ordering
+    ''' and grouping, follows objDataHandler.GStr_Tab.
     ''' </summary>
     Private bStr_Tab As String
 
@@ -22,7 +21,7 @@ Partial Public Class Reports
             Dim strFields As String = Nothing
             ' Replace removes the "Reports-" prefix, so a tab name with or without it reaches the
             ' same case. Ordering follows the data handler's tab, not bStr_Tab.
-            Select Case Replace(pobj_DataHandler.GStr_Tab, "Reports-", "")
+            Select Case Replace(objDataHandler.GStr_Tab, "Reports-", "")
                 ' default Ordering  for the Report210
                 Case "Report210"
                     strFields = "ORDER BY [Full Path],[Folder/File Path], [Folder/File Name], [Folder/File Type], [Owner]"
@@ -275,7 +274,7 @@ Partial Public Class Reports
     Public ReadOnly Property GroupBy As String
         Get
             Dim strGroupBy As String
-            Select Case Replace(pobj_DataHandler.GStr_Tab, "Reports-", "")
+            Select Case Replace(objDataHandler.GStr_Tab, "Reports-", "")
                 ' Only these two reports are named. Every other report gets String.Empty.
                 Case "Report222"
 
@@ -295,7 +294,7 @@ Partial Public Class Reports
         Get
             ' Read from Common.GetFilter on every access and never cached, so each query reflects
             ' the data handler's current filter.
-            mStr_Filter = Common.GetFilter(pobj_DataHandler)
+            mStr_Filter = ARK_Support.GetFilter(objDataHandler)
         End Get
     End Property
 
@@ -303,7 +302,7 @@ Partial Public Class Reports
         Get
             ' Len returns 0 for Nothing as well as for an empty string, so both count as
             ' unfiltered.
-            IsFiltered = (Len(Common.GetFilter(pobj_DataHandler)) <> 0)
+            IsFiltered = (Len(ARK_Support.GetFilter(objDataHandler)) <> 0)
         End Get
     End Property
     ''' <summary>
@@ -329,12 +328,12 @@ Partial Public Class Reports
                 ' earlier output. The same formatted list is then both the select list and the
                 ' sort key.
                 CustomFields = mf_FormatCustomFields(CustomFields)
-                Query = "Select  " & CustomFields & mf_FromClause(Str_DispName) & FilterString & Str_Query & GroupBy &
+                Query = "Select  " & CustomFields & GetSQL() & FilterString & Str_Query & GroupBy &
                     " ORDER BY " & CustomFields
             Else
                 ' & turns Nothing from GroupBy or OrderBy into an empty string. A report with no
                 ' default order therefore gets no ORDER BY clause, and the query still builds.
-                Query = "Select  " & Fields & mf_FromClause(Str_DispName) & FilterString & Str_Query & GroupBy & OrderBy
+                Query = "Select  " & Fields & GetSQL() & FilterString & Str_Query & GroupBy & OrderBy
             End If
         End Get
     End Property
@@ -352,7 +351,7 @@ Partial Public Class Reports
 
             ' Leaves out both FilterString and the user filter, and always selects Fields. OrderBy
             ' still switches to " ORDER BY " & CustomFields when that is set.
-            QueryWithOutFilterAndCustomFields = "Select  " & Fields & mf_FromClause(Str_DispName) & GroupBy & OrderBy
+            QueryWithOutFilterAndCustomFields = "Select  " & Fields & GetSQL() & GroupBy & OrderBy
         End Get
     End Property
 
@@ -378,9 +377,9 @@ Partial Public Class Reports
             End If
             If Not String.IsNullOrWhiteSpace(CustomFields) Then
                 CustomFields = mf_FormatCustomFields(CustomFields)
-                QueryWithoutOrder = "Select  " & CustomFields & mf_FromClause(Str_DispName) & FilterString & Str_Query
+                QueryWithoutOrder = "Select  " & CustomFields & GetSQL() & FilterString & Str_Query
             Else
-                QueryWithoutOrder = "Select  " & Fields & mf_FromClause(Str_DispName) & FilterString & Str_Query
+                QueryWithoutOrder = "Select  " & Fields & GetSQL() & FilterString & Str_Query
             End If
 
         End Get
@@ -397,10 +396,10 @@ Partial Public Class Reports
 
             If Not String.IsNullOrWhiteSpace(CustomFields) Then
                 CustomFields = mf_FormatCustomFields(CustomFields)
-                QueryWithoutReportFilter = "Select  " & CustomFields & mf_FromClause(Str_DispName) & FilterString
+                QueryWithoutReportFilter = "Select  " & CustomFields & GetSQL() & FilterString
 
             Else
-                QueryWithoutReportFilter = "Select  " & Fields & mf_FromClause(Str_DispName) & FilterString
+                QueryWithoutReportFilter = "Select  " & Fields & GetSQL() & FilterString
 
             End If
         End Get
@@ -415,9 +414,9 @@ Partial Public Class Reports
                 CustomFields = mf_FormatCustomFields(CustomFields)
                 ' No WHERE text is produced here, yet grouping and ordering are kept. Custom
                 ' fields sort in the order they are listed.
-                QueryWithoutFilter = "Select  " & CustomFields & mf_FromClause(Str_DispName) & GroupBy & " ORDER BY " & CustomFields
+                QueryWithoutFilter = "Select  " & CustomFields & GetSQL() & GroupBy & " ORDER BY " & CustomFields
             Else
-                QueryWithoutFilter = "Select  " & Fields & mf_FromClause(Str_DispName) & GroupBy & OrderBy
+                QueryWithoutFilter = "Select  " & Fields & GetSQL() & GroupBy & OrderBy
             End If
         End Get
     End Property

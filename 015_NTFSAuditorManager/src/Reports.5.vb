@@ -31,7 +31,7 @@ Partial Public Class Reports
                     ' The back end is checked separately in each Case. Only the SQL back end gets
                     ' the prefixed, run-specific names. Any other value of BackEndDatabase falls
                     ' to the plain local names in the Else branch.
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         ' SQL name layout for this report is prefix & timestamp & base name, with
                         ' no task name. With prefix "P", timestamp "S" and base "tblShare", the
                         ' result is "[PStblShare]". The brackets are part of the returned string,
@@ -45,7 +45,7 @@ Partial Public Class Reports
                     'Under nodes - share & permissions
                 Case "Report17"
                     ReDim varTab(0)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShareSecurity]"
                     Else
                         varTab(0) = "[tblShareSecurity]"
@@ -56,7 +56,7 @@ Partial Public Class Reports
                     ' index 1 is its matching security table. Keep that order when adding or
                     ' changing cases.
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         ' For folder and file reports the task name sits between the prefix and
                         ' the timestamp. With prefix "P", task "T" and timestamp "S", the result
                         ' is "[PTStblUserGroups-Folders]". Leaving out the task name would point
@@ -73,7 +73,7 @@ Partial Public Class Reports
                     'Under folders - share & permissions
                 Case "Report211"
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups]"
                         varTab(1) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups-FolderSecurity]"
                     Else
@@ -83,7 +83,7 @@ Partial Public Class Reports
                     'Under files - share & permissions
                 Case "Report210"
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups]"
                         varTab(1) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity]"
                     Else
@@ -93,7 +93,7 @@ Partial Public Class Reports
                     'user group summary report - folders - share level & nfts level permissions
                 Case "Report219"
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-SOXUserGroups]"
                         varTab(1) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-SOXUserGroups-FolderSecurity]"
                     Else
@@ -103,7 +103,7 @@ Partial Public Class Reports
                     'user group summary report - files - share level & nfts level permissions
                 Case "Report223"
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-Files]"
                         varTab(1) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-FileSecurity]"
                     Else
@@ -114,7 +114,7 @@ Partial Public Class Reports
                 Case "Report212"
                     ' Report212 returns exactly the same tables as Report210.
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups]"
                         varTab(1) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity]"
                     Else
@@ -124,7 +124,7 @@ Partial Public Class Reports
                     'Under folders - share & permissions
                 Case "Report213"
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         ' The two names differ in more than their suffix: "Users" in the first and
                         ' "User" in the second. They are literals and must match the stored table
                         ' names character for character.
@@ -137,7 +137,7 @@ Partial Public Class Reports
                     'Under folders - share & permissions
                 Case "Report214"
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions]"
                         varTab(1) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-EffectivePermissionsSecurity]"
                     Else
@@ -147,7 +147,7 @@ Partial Public Class Reports
                     ' effective permissions
                 Case "Report224"
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions]"
                         varTab(1) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissionsSecurity]"
                     Else
@@ -157,7 +157,7 @@ Partial Public Class Reports
                     'Under files - share & permissions
                 Case "Report215"
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions]"
                         varTab(1) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity]"
                     Else
@@ -167,7 +167,7 @@ Partial Public Class Reports
                     ' effective permissions
                 Case "Report225"
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions]"
                         varTab(1) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity]"
                     Else
@@ -177,7 +177,7 @@ Partial Public Class Reports
                     'Under folders - permissions
                 Case "Report255"
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         ' Power search tables take only the prefix plus a fixed "PowerSearch"
                         ' segment, with no task name or timestamp. So every run on the SQL back
                         ' end shares these two tables.
@@ -190,7 +190,7 @@ Partial Public Class Reports
                     'Under files - permissions
                 Case "Report256"
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         ' The files power search is held in tables whose names still start with
                         ' "tblFolders-". This is the name the code uses for Report256.
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "PowerSearchtblFolders-AuditPowerSearch-Property]"
@@ -203,7 +203,7 @@ Partial Public Class Reports
                 Case "Report257"
                     ' Index 0 holds the folder table and index 1 its security table.
                     ReDim varTab(2)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         ' Compare tables take the timestamp but no task name.
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblCompare-Folder]"
                         varTab(1) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblCompare-FolderSecurity]"
@@ -214,7 +214,7 @@ Partial Public Class Reports
                     'Compare Report - Export
                 Case "Report258"
                     ReDim varTab(2)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         ' The export variant of the compare report uses its own pair of tables,
                         ' separate from Report257.
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblCompareExportFile-Folder]"
@@ -226,7 +226,7 @@ Partial Public Class Reports
                     ' effective permissions
                 Case "Report226"
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         ' Timestamp only, with no task name, unlike the folder reports above that
                         ' include the task name.
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-DACFolderPermissions]"
@@ -239,7 +239,7 @@ Partial Public Class Reports
                     ' Report216 returns exactly the same tables as Report226. A change to one list
                     ' should be checked against the other.
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-DACFolderPermissions]"
                         varTab(1) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-DACFolderPermissionsSecurity]"
                     Else
@@ -248,7 +248,7 @@ Partial Public Class Reports
                     End If
                 Case "Report217"
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         ' Unlike the other pairs, these two tables are not an object/security
                         ' pair. Index 0 is the CAP details table and index 1 is the CAR details
                         ' table.
@@ -262,7 +262,7 @@ Partial Public Class Reports
                 Case "Report218"
                     ' Single-table report. Timestamp only, with no task name, on the SQL back end.
                     ReDim varTab(0)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-AppliedPolicy]"
                     Else
                         varTab(0) = "[tblFolders-AppliedPolicy]"
@@ -270,7 +270,7 @@ Partial Public Class Reports
                     'Under folders 
                 Case "Report231"
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         ' Report231 to Report240 all follow the same pattern on SQL: prefix & task
                         ' & timestamp & base name, with the security table at index 1. A new
                         ' report in this group should copy this layout.
@@ -282,7 +282,7 @@ Partial Public Class Reports
                     End If
                 Case "Report232"
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblBrokenInheritance-Folder]"
                         varTab(1) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblBrokenInheritance-FolderSecurity]"
                     Else
@@ -291,7 +291,7 @@ Partial Public Class Reports
                     End If
                 Case "Report233"
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblOrphaned-Folder]"
                         varTab(1) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblOrphaned-FolderSecurity]"
                     Else
@@ -300,7 +300,7 @@ Partial Public Class Reports
                     End If
                 Case "Report234"
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDisabledAccount-Folder]"
                         varTab(1) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDisabledAccount-FolderSecurity]"
                     Else
@@ -309,7 +309,7 @@ Partial Public Class Reports
                     End If
                 Case "Report235"
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDestructiveAccess-Folder]"
                         varTab(1) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDestructiveAccess-FolderSecurity]"
                     Else
@@ -318,7 +318,7 @@ Partial Public Class Reports
                     End If
                 Case "Report236"
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDenyAccess-Folder]"
                         varTab(1) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDenyAccess-FolderSecurity]"
                     Else
@@ -327,7 +327,7 @@ Partial Public Class Reports
                     End If
                 Case "Report237"
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblIndirectInherited-Folder]"
                         varTab(1) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblIndirectInherited-FolderSecurity]"
                     Else
@@ -336,7 +336,7 @@ Partial Public Class Reports
                     End If
                 Case "Report238"
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblEffectivePermissions-Folder]"
                         varTab(1) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblEffectivePermissions-FolderSecurity]"
                     Else
@@ -345,7 +345,7 @@ Partial Public Class Reports
                     End If
                 Case "Report239"
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblHiddenGroup-Folder]"
                         varTab(1) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblHiddenGroup-FolderSecurity]"
                     Else
@@ -354,7 +354,7 @@ Partial Public Class Reports
                     End If
                 Case "Report240"
                     ReDim varTab(1)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DBIs.SQLDB Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         ' This pair covers both folders and files under a parent folder in one
                         ' table, with its security table at index 1.
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblParentFolder-FoldersFiles]"

@@ -12,7 +12,7 @@ Partial Public Class Reports
             Dim strGridHeaderOptions() As String
             ' The tab name carries a "Reports-" prefix, so "Reports-Report4" is matched as
             ' "Report4".
-            Select Case Replace(yqOS1.GStr_Tab, "Reports-", "")
+            Select Case Replace(objDataHandler.GStr_Tab, "Reports-", "")
                 Case "Report1"
                     ReportHeader = ApplyTranslationByChecking("	Domain Name	Domain Name(T)")
                 Case "Report2"
@@ -155,7 +155,7 @@ Partial Public Class Reports
         ' two entries.
         strTables = DirectCast(Tables.Clone(), String())
         ' The grid columns are cleared before any collection starts.
-        yqOS1.GGrid.ColumnCount = 0
+        objDataHandler.GGrid.ColumnCount = 0
         intReportValidationCtr = 0
         intErrCount = 0
         ' Report114 and Report217 skip the per-server flush. Report217 instead empties its two
@@ -184,12 +184,12 @@ Partial Public Class Reports
                                     ' removed before quoting.
                                     strSQL = "DomainName = ' ' And ServerName = " & mGlob.Quotes(Replace(strFileServerName, "\", "")) & AddConditionToFlushTable(strReportID)
 
-                                    mGlob.Zap(Tables(B), yqOS1.DbName("."), strSQL)
+                                    mGlob.Zap(Tables(B), objDataHandler.DbName("."), strSQL)
                                     ' The status filter uses the raw server string and a prefix
                                     ' match, so "Report1%" also deletes Report10, Report114 and
                                     ' other Report1… statuses for that server. It runs once per
                                     ' table in Tables.
-                                    mGlob.Zap("tblStatus", yqOS1.DbName("."), "Src=" & mGlob.Quotes(varServers(intCtr)) & " And ReportName Like " & mGlob.Quotes(strReportID + "%"))
+                                    mGlob.Zap("tblStatus", objDataHandler.DbName("."), "Src=" & mGlob.Quotes(varServers(intCtr)) & " And ReportName Like " & mGlob.Quotes(strReportID + "%"))
                                 Next
                             End If
                         Next intCtr
@@ -247,9 +247,9 @@ Partial Public Class Reports
             bClassObj.AppPath = mGlob.GStr_AppPath
             bClassObj.ReportId = strReportID
             bClassObj.ConnectionMGRObject = p10BaZ
-            bClassObj.ErrorLogFileName = yqOS1.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+            bClassObj.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
             bClassObj.MainWindowHandle = PermissionsReportFolderNameWindowHandle
-            bClassObj.TimeStampName = yqOS1.Gstr_TableTimeStamp
+            bClassObj.TimeStampName = objDataHandler.Gstr_TableTimeStamp
             bClassObj.IncludeErrorDetails = IncludeErrorDetails
             bClassObj.IncludeMembership = IncludeMembership
             bClassObj.IncludeSID = IncludeSID
@@ -277,7 +277,7 @@ Partial Public Class Reports
         If Not IsNothing(varServers) And IsArray(varServers) Then
             For intCtr = 0 To UBound(varServers)
                 If Not Trim(varServers(intCtr)) = "" Then
-                    If Not mGlob.HasData("Select ReportStatus from tblStatus Where Src=" & mGlob.Quotes(varServers(intCtr)) & "And ReportName=" & mGlob.Quotes(strReportID), yqOS1.DbName(".")) Then
+                    If Not mGlob.HasData("Select ReportStatus from tblStatus Where Src=" & mGlob.Quotes(varServers(intCtr)) & "And ReportName=" & mGlob.Quotes(strReportID), objDataHandler.DbName(".")) Then
                         intErrCount = intErrCount + 1
 
                         ' Each resize gives intErrCount + 1 slots, so the last slot stays empty.

@@ -53,7 +53,7 @@ Partial Public Class Reports
             ' cleared. The deletes do not depend on which share is current, so one non-blank
             ' entry is enough to clear them all, and later entries repeat the same deletes.
             If Inter Then
-                If ADConnectionManager.BackEndDatabase = BackEndDB.MSAccessDB Then
+                If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then
                     If Not IsNothing(Param) And IsArray(Param) Then
                         For xx = 0 To UBound(Param)
                             If Trim(Param(xx)) <> "" Then
@@ -88,15 +88,15 @@ Partial Public Class Reports
                 ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called
                 ' whatever the backend. The inheritance and subfolder choices read here apply
                 ' to the whole report, not to one share.
-                Call GetIncludeExcludeCriteria(IIf(ADConnectionManager.BackEndDatabase = BackEndDB.MSAccessDB, .DbName(), .SingleSQLDbName()), Report_Name, IsExcludeInheritance, IsIncludeSubFolder)
+                Call GetIncludeExcludeCriteria(IIf(ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess, .DbName(), .SingleSQLDbName()), Report_Name, IsExcludeInheritance, IsIncludeSubFolder)
                 For xx = 0 To UBound(Param)
                     If Trim(Param(xx)) <> "" Then
-                        Call FilterReportsCriteria(Param(xx), IIf(ADConnectionManager.BackEndDatabase = BackEndDB.MSAccessDB, .DbName(), .SingleSQLDbName()), Report_Name, IsSubfolder, IncludeInheritance, IncludeDisabledObjects, IsEnumerateGroup, SubFolderLevel, SelectedFolder, SID)
+                        Call FilterReportsCriteria(Param(xx), IIf(ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess, .DbName(), .SingleSQLDbName()), Report_Name, IsSubfolder, IncludeInheritance, IncludeDisabledObjects, IsEnumerateGroup, SubFolderLevel, SelectedFolder, SID)
                         ' Booleans concatenate as True or False. For example, share \\FS1\Data
                         ' with True, False, False, True, level 2 and folder Finance gives
                         ' "\\FS1\Data|True|False|False|True|2|Finance".
                         TrusteeName = Param(xx) & "|" & IsSubfolder & "|" & IncludeInheritance & "|" & IncludeDisabledObjects & "|" & IsEnumerateGroup & "|" & SubFolderLevel & "|" & SelectedFolder
-                        Call GetBuiltinReportStatus(TrusteeName, Report_Name, IIf(ADConnectionManager.BackEndDatabase = BackEndDB.MSAccessDB, .DbName(), .SingleSQLDbName()), ReportStatus, DH.Gstr_TableTimeStamp)
+                        Call GetBuiltinReportStatus(TrusteeName, Report_Name, IIf(ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess, .DbName(), .SingleSQLDbName()), ReportStatus, DH.Gstr_TableTimeStamp)
                         ' EImpAll is declared once and never reset per share, so an answer
                         ' given for an earlier share still decides later shares whose status
                         ' is not "C". Until a prompt has been shown, it is DialogResult.None
@@ -156,7 +156,7 @@ Partial Public Class Reports
                 ' ReportTable(0) and ReportTable(1) are passed as the report tables, so Tables
                 ' needs at least two entries.
                 ReportTable = Tables.Clone
-                Call CreateTableStructure(Report_Name, tblCopy, IIf(ADConnectionManager.BackEndDatabase = BackEndDB.MSAccessDB, .DbName(), .SingleSQLDbName()))
+                Call CreateTableStructure(Report_Name, tblCopy, IIf(ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess, .DbName(), .SingleSQLDbName()))
                 oBuiltinReport = New BuiltinReports
                 oBuiltinReport.AppPath = GStr_AppPath
                 oBuiltinReport.ConnectionMGRObject = mObjConnection
@@ -237,7 +237,7 @@ Crowbar:
             ' With Inter set, the tables and this report's status rows are cleared once for
             ' any non-blank share. Later entries only repeat the same deletes.
             If Inter Then
-                If ADConnectionManager.BackEndDatabase = BackEndDB.MSAccessDB Then
+                If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then
                     If Not IsNothing(Param) And IsArray(Param) Then
                         For xx = 0 To UBound(Param)
                             If Trim(Param(xx)) <> "" Then
@@ -266,14 +266,14 @@ Crowbar:
             TableCreate = 0
             yy = 0
             If Not IsNothing(Param) And IsArray(Param) Then
-                Call GetIncludeExcludeCriteria(IIf(ADConnectionManager.BackEndDatabase = BackEndDB.MSAccessDB, .DbName(), .SingleSQLDbName()), Report_Name, IsExcludeInheritance, IsIncludeSubFolder)
+                Call GetIncludeExcludeCriteria(IIf(ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess, .DbName(), .SingleSQLDbName()), Report_Name, IsExcludeInheritance, IsIncludeSubFolder)
                 For xx = 0 To UBound(Param)
                     If Trim(Param(xx)) <> "" Then
-                        Call FilterReportsCriteria(Param(xx), IIf(ADConnectionManager.BackEndDatabase = BackEndDB.MSAccessDB, .DbName(), .SingleSQLDbName()), Report_Name, IsSubfolder, IncludeInheritance, IncludeDisabledObjects, IsEnumerateGroup, SubFolderLevel, SelectedFolder, SID)
+                        Call FilterReportsCriteria(Param(xx), IIf(ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess, .DbName(), .SingleSQLDbName()), Report_Name, IsSubfolder, IncludeInheritance, IncludeDisabledObjects, IsEnumerateGroup, SubFolderLevel, SelectedFolder, SID)
                         ' The status is looked up by the share joined with every filter value,
                         ' so changing any filter gives a different key.
                         TrusteeName = Param(xx) & "|" & IsSubfolder & "|" & IncludeInheritance & "|" & IncludeDisabledObjects & "|" & IsEnumerateGroup & "|" & SubFolderLevel & "|" & SelectedFolder
-                        Call GetBuiltinReportStatus(TrusteeName, Report_Name, IIf(ADConnectionManager.BackEndDatabase = BackEndDB.MSAccessDB, .DbName(), .SingleSQLDbName()), ReportStatus, DH.Gstr_TableTimeStamp)
+                        Call GetBuiltinReportStatus(TrusteeName, Report_Name, IIf(ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess, .DbName(), .SingleSQLDbName()), ReportStatus, DH.Gstr_TableTimeStamp)
                         ' EImpAll carries over between shares. A single answer can decide
                         ' shares that were never prompted.
                         If ReportStatus = "C" Then
@@ -328,7 +328,7 @@ Crowbar:
                 ' The first two table names become the report's source tables, so Tables needs
                 ' at least two entries.
                 ReportTable = Tables.Clone
-                Call CreateTableStructure(Report_Name, tblCopy, IIf(ADConnectionManager.BackEndDatabase = BackEndDB.MSAccessDB, .DbName(), .SingleSQLDbName()))
+                Call CreateTableStructure(Report_Name, tblCopy, IIf(ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess, .DbName(), .SingleSQLDbName()))
                 oBuiltinReport = New BuiltinReports
                 oBuiltinReport.AppPath = GStr_AppPath
                 oBuiltinReport.ConnectionMGRObject = mObjConnection

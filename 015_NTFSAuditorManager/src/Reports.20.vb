@@ -1,0 +1,87 @@
+Option Strict Off
+Option Explicit On
+Imports NTFSSecurityManagementSuiteCommon
+
+Partial Public Class Reports
+
+    ''' <summary>
+    ''' Deletes the rows of a SQL Server table that match the condition (all rows when it is empty)
+    ''' through a connection the caller keeps open. False when the delete fails.
+    ''' </summary>
+    Private Function ZapSQLTableWithConnection(ByVal objConnection As Object, ByVal Astr_TableName As String, ByVal Astr_DbName As String, Optional ByVal astrCondition As String = "") As Boolean
+        Try
+            objConnection.Execute("Delete from " & Astr_TableName & IIf(Len(astrCondition) > 0, " Where " & astrCondition, ""), , CShort(128))
+            ZapSQLTableWithConnection = True
+        Catch ex As Exception
+            WriteToLog(Err.Number, Err.Description, "Reports", "ZapSQLTableWithConnection")
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' The custom column list as a select list: each comma-separated name in brackets, so
+    ''' "Owner, [Folder Path]" gives "[Owner],[Folder Path]". A list already in that form comes
+    ''' back unchanged.
+    ''' </summary>
+    Private Function mf_FormatCustomFields(ByVal strFields As String) As String
+        Dim lstFields As New List(Of String)
+        For Each strField As String In Split(strFields, ",")
+            strField = Trim(strField)
+            If strField <> "" Then lstFields.Add("[" & strField.Trim("["c, "]"c) & "]")
+        Next
+        mf_FormatCustomFields = Join(lstFields.ToArray(), ",")
+    End Function
+
+End Class
+
+''' <summary>
+''' The saved filter and column choice of the current view: tblFilter and tblCustomView of the
+''' Filter database, for the DataHandler's domain, host and tab.
+''' </summary>
+Friend Module ARK_Support
+
+    ''' <summary>The saved filter conditions, joined with " And "; empty when none is saved.</summary>
+    Friend Function GetFilter(ByVal objDataHandler As DataHandler) As String
+        Dim lstConditions As New List(Of String)
+        For Each strValue As String In ReadViewSetting(objDataHandler, "Select [Conditions] from [tblFilter] where [STab] = ? and [Domain Name] = ? and [Host Name] = ? order by [Sno]")
+            If Trim(strValue) <> "" Then lstConditions.Add("(" & strValue & ")")
+        Next
+        GetFilter = Join(lstConditions.ToArray(), " And ")
+    End Function
+
+    ''' <summary>The saved column list of the view; empty when none is saved.</summary>
+    Friend Function GetCustom(ByVal objDataHandler As DataHandler) As String
+        GetCustom = ""
+        For Each strValue As String In ReadViewSetting(objDataHandler, "Select [SFields] from [tblCustomView] where [STab] = ? and [Domain Name] = ? and [Host Name] = ?")
+            If Trim(strValue) <> "" Then Return strValue
+        Next
+    End Function
+
+    Private Function ReadViewSetting(ByVal objDataHandler As DataHandler, ByVal strQuery As String) As List(Of String)
+        Dim lstValues As New List(Of String)
+        Dim objConnection As Object = Nothing
+        Dim objCommand As Object
+        Dim objRecords As Object = Nothing
+        If objDataHandler Is Nothing Then Return lstValues
+        Try
+            If Not mGlob.OpenConnection(objConnection, objDataHandler.DbName("Filter")) Then Return lstValues
+            objCommand = CreateObject("ADODB.Command")
+            objCommand.ActiveConnection = objConnection
+            objCommand.CommandText = strQuery
+            objCommand.Parameters.Append(objCommand.CreateParameter("STab", 200, 1, 255, objDataHandler.GStr_Tab & ""))
+            objCommand.Parameters.Append(objCommand.CreateParameter("Domain", 200, 1, 255, objDataHandler.GStr_Domain & ""))
+            objCommand.Parameters.Append(objCommand.CreateParameter("Host", 200, 1, 255, objDataHandler.GStr_Host & ""))
+            objRecords = objCommand.Execute()
+            Do While Not objRecords.EOF
+                lstValues.Add(objRecords.Fields(0).Value & "")
+                objRecords.MoveNext()
+            Loop
+        Catch ex As Exception
+            mGlob.WriteToLog(Err.Number, ex.Message, "ARK_Support", "ReadViewSetting")
+        Finally
+            mGlob.CloseRecordset(objRecords, True)
+            mGlob.CloseConnection(objConnection)
+        End Try
+        Return lstValues
+    End Function
+
+End Module
