@@ -16,7 +16,7 @@ Partial Public Class DataHandler
     Public GstrCustomDomainName As String
     Public Gstr_TableTaskName As String
     Public Gstr_TableTimeStamp As String
-    Public Gstr_SelectedAccount As String
+    Public Gstr_SelectedAccount As List(Of String)
 
     ' The data folder and the current module are one per program, as in the manager's DataHandler.
     Private Shared mStrPath As String

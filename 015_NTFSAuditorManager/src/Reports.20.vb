@@ -31,6 +31,46 @@ Partial Public Class Reports
         mf_FormatCustomFields = Join(lstFields.ToArray(), ",")
     End Function
 
+    ''' <summary>
+    ''' In AD enumeration mode (EnumMode 1) the domain reports 2, 3, 5, 6 and 7 select by server
+    ''' (detail1 holds server names) instead of by domain. Other reports keep their FROM clause.
+    ''' </summary>
+    Public Sub GetADFromQuery(ByRef From As String)
+        If String.Equals(Replace(objDataHandler.GStr_Tab, "Reports-", ""), "Report2") Then
+            From = ""
+            From = " From tblOSDetails,tblDomainMaster Where tblOSDetails.DomainName = tblDomainMaster.DomainName " & _
+                    " And tblOSDetails.ServerName = tblDomainMaster.ServerName " & _
+                    " And tblOSDetails.ServerName in " & _
+                    " (Select detail1 from tblReportConfig Where detail1 <> null)"
+        ElseIf String.Equals(Replace(objDataHandler.GStr_Tab, "Reports-", ""), "Report3") Then
+            From = ""
+            ' The OSType like 'Error%' terms keep servers whose collection failed in the result.
+            From = " From tblDomainMaster Where ServerName in " & _
+                    "(Select detail1 from tblReportConfig where detail1 is not null)" & _
+                    " And ( OSType in (select name from tblReportConfig where name is not null) or OSType like 'Error%')"
+        ElseIf String.Equals(Replace(objDataHandler.GStr_Tab, "Reports-", ""), "Report5") Then
+            From = ""
+            From = " From tblAppServers,tblDomainMaster Where tblAppServers.DomainName = tblDomainMaster.DomainName " & _
+                    " And tblAppServers.ServerName = tblDomainMaster.ServerName " & _
+                    " And ( OSType in (Select Name from tblReportConfig Where Name <> null) or OSType like 'Error%') And tblAppServers.ServerName in " & _
+                    " (Select detail1 from tblReportConfig Where detail1 <> null)"
+
+        ElseIf String.Equals(Replace(objDataHandler.GStr_Tab, "Reports-", ""), "Report6") Then
+            From = ""
+            From = " From tblService,tblDomainMaster Where tblService.DomainName = tblDomainMaster.DomainName " & _
+                    " And tblService.ServerName = tblDomainMaster.ServerName" & _
+                    " And ( OSType in (Select Name from tblReportConfig Where Name <> null) or OSType like 'Error%') And tblService.ServerName in" & _
+                    " (Select detail1 from tblReportConfig Where detail1 <> null)"
+        ElseIf String.Equals(Replace(objDataHandler.GStr_Tab, "Reports-", ""), "Report7") Then
+            From = ""
+            From = " From tblAudit,tblDomainMaster Where tblAudit.DomainName = tblDomainMaster.DomainName And" & _
+                    " tblAudit.ServerName = tblDomainMaster.ServerName" & _
+                    " And tblAudit.ServerName in (Select detail1 from tblReportConfig Where detail1 <> null) And" & _
+                    " (Auditstatus in (Select detail from tblreportconfig where detail <> null) Or AuditStatus like 'Error%' or ostype like 'Error%') And" & _
+                    " (OSType in (Select name from tblreportconfig where name <> null) or ostype like 'Error%')"
+        End If
+    End Sub
+
 End Class
 
 ''' <summary>
