@@ -25,11 +25,6 @@ Partial Public Class BuiltinReports
 
 #Region "Constant Declaration"
 
-    ''' <summary>
-    ''' A SID string plus this suffix forms a key in the permission dictionaries, e.g. SID &amp;
-    ''' "$Allow". Not-inherited entries use "$AllowNI" and "$DenyNI".
-    ''' </summary>
-    Public Const ALLOW As String = "$Allow"
 
 #End Region
 

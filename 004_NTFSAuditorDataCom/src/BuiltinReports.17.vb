@@ -9,7 +9,6 @@ Imports VB = Microsoft.VisualBasic
 Partial Public Class BuiltinReports
 
 
-    Public Const ALLOW As String = "$Allow"
     Private EDWS5Z As Boolean
 
 

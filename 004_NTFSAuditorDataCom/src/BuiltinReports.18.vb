@@ -29,11 +29,6 @@ Partial Public Class BuiltinReports
     Private currentReportId As String
 #End Region
 #Region "Public Variables to store the resource type"
-    ''' <summary>
-    ''' These suffixes are appended to a SID string to build the dictAceList keys, for example SID
-    ''' &amp; "$Allow". The non-inherited variants use "$AllowNI" and "$DenyNI".
-    ''' </summary>
-    Public Const ALLOW As String = "$Allow"
 #End Region
     ''' <summary>
     ''' Maps an account name to the paths recorded for it. The first entry is used to resolve the

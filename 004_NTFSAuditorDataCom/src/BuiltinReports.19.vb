@@ -8,11 +8,6 @@ Partial Public Class BuiltinReports
     Private lstoAccountlist As List(Of Object)
 
     Private m_DatabasePath As String
-    ''' <summary>
-    ''' These suffixes are appended to a SID string to form permission-dictionary keys; "$AllowNI"
-    ''' and "$DenyNI" follow the same scheme as literals.
-    ''' </summary>
-    Public Const ALLOW = "$Allow"
 
     Private m_ValidAccounts As Boolean
 

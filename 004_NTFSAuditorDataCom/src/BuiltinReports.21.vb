@@ -9,7 +9,6 @@ Partial Public Class BuiltinReports
     Dim strAllDomainControllerName As List(Of Object)
     Dim strReportName As String
 
-    Public Const ALLOW As String = "$Allow"
 
 
 

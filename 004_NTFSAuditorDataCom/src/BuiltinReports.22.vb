@@ -29,11 +29,6 @@ Partial Public Class BuiltinReports
     Private m_Password As String
     Private IsPause As Boolean
     Private strFolderSecurity As String
-    ''' <summary>
-    ''' These are suffixes appended to a SID string to form keys in the permission dictionaries,
-    ''' alongside "$AllowNI" and "$DenyNI" for non-inherited entries.
-    ''' </summary>
-    Public Const ALLOW As String = "$Allow"
     Private m_UseDefaultCredentials As Boolean
 
     Private Sub StoreSpecificEffectivePermission_File(ByVal GroupCon As Dictionary(Of String, String), ByRef objUserhashtable As Dictionary(Of String, String), ByRef SharePath As String, ByRef FolderPath As String, ByRef finalfoldername As String)

@@ -5,11 +5,6 @@ Partial Public Class BuiltinReports
 
 
 #Region "Members"
-    ''' <summary>
-    ''' These suffixes are appended to a SID to form dictionary keys, e.g. SID &amp; "$Allow". They
-    ''' are not the ace type names.
-    ''' </summary>
-    Public Const ALLOW As String = "$Allow"
 
 #End Region
 

@@ -12,11 +12,6 @@ Imports System.Security.AccessControl
 Partial Public Class BuiltinReports
 
 #Region "***General constants***"
-        ''' <summary>
-        ''' Stored permission keys are a SID followed by ALLOW or DENY, with NOTINHERITED appended
-        ''' for the subfolders-and-files entry, e.g. "X$DenyNI".
-        ''' </summary>
-        Public Const ALLOW As String = "$Allow", DENY As String = "$Deny",
                      NOTINHERITED As String = "NI",
                      YES As String = "Yes", NO As String = "No", ALLOW_ONLY As String = "Allow",
                      DENY_ONLY As String = "Deny"

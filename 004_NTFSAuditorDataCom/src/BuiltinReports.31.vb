@@ -4,11 +4,6 @@ Imports System.Security.Principal
 
 Partial Public Class BuiltinReports
 
-    ''' <summary>
-    ''' These are dictionary key suffixes. A SID's rule list is stored under the SID followed by one
-    ''' of these, and "NI" is appended for the second list of each kind.
-    ''' </summary>
-    Public Const ALLOW As String = "$Allow"
 
     ''' <summary>
     ''' For one account and path, reads the access rules, derives server, share and folder names,

@@ -11,7 +11,6 @@ Imports System.Collections.Concurrent
 Partial Public Class BuiltinReports
 
     'Constants used to form filters for advanced Access control Permissions selection
-    Public Const ALLOW As String = "$Allow"
     'Constant lookup Values
     ''' <summary>
     ''' Name of the table both backends write result rows into and under which the bad ACE list is

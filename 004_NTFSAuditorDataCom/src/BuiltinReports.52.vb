@@ -12,13 +12,6 @@ Partial Public Class BuiltinReports
 
 
 #Region "Constants"
-    ''' <summary>
-    ''' These "$" constants are suffixes appended to an account SID to form dictionary keys, e.g.
-    ''' the SID followed by "$Success" holds inherited success rights. The same suffix followed by
-    ''' "NI" (such as "$SuccessNI") holds explicit rights. The constants without "$" are labels
-    ''' passed to the row writer.
-    ''' </summary>
-    Public Const ALLOW = "$Allow"
 #End Region
 
 #Region "Advanced-ACE"

@@ -22,11 +22,6 @@ Partial Public Class BuiltinReports
     Dim buffer_PowerFileAudit As BufferBlock(Of DmDetails)
     Dim action_PowerFileAudit As ActionBlock(Of DmDetails)
 
-    ''' <summary>
-    ''' These are suffixes appended to a SID to form HoldingAdvancePerms keys. NOTINHERITED also
-    ''' marks not-inherited rows passed to CallListShares.
-    ''' </summary>
-    Public Const ALLOW As String = "$Allow"
 
 
 #End Region

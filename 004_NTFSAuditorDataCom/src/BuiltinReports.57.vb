@@ -17,11 +17,6 @@ Partial Public Class BuiltinReports
 
 #Region "Class Members"
 
-    ''' <summary>
-    ''' Suffixes appended to a SID to form dictionary keys. For SID "S1" the inherited keys are
-    ''' "S1$Allow" and "S1$Deny".
-    ''' </summary>
-    Public Const ALLOW As String = "$Allow"
 
 #End Region
 

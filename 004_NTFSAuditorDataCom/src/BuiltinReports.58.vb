@@ -15,11 +15,6 @@ Partial Public Class BuiltinReports
     Private dcDomainName As DataColumn
     Private OutputFolderPath As String
 
-    ''' <summary>
-    ''' Key suffixes for the basic-permission dictionary: SID &amp; ALLOW and SID &amp; ALLOW &amp;
-    ''' "NI" name the two allow entries, and DENY follows the same pattern.
-    ''' </summary>
-    Public Const ALLOW = "$Allow"
 
     ''' <summary>
     ''' Gathers the basic permissions stored for one SID under the allow and deny key forms, then

@@ -11,11 +11,6 @@ Partial Public Class BuiltinReports
 
     'Variable for maintable name
 
-    ''' <summary>
-    ''' These suffixes follow a SID to key inherited rules. Explicit rules use "$AllowNI" and
-    ''' "$DenyNI", written as literals.
-    ''' </summary>
-    Public Const ALLOW As String = "$Allow"
 
 #End Region
 

@@ -5,10 +5,6 @@ Imports System
 Imports VB = Microsoft.VisualBasic
 
 Partial Public Class BuiltinReports
-    ''' <summary>
-    ''' ALLOW and DENY are appended to the account SID to form keys into the permissions dictionary.
-    ''' </summary>
-    Public Const ALLOW As String = "$Allow"
 
     ''' <summary>
     ''' Builds one report row for a single account SID: resolves its allow and deny rights, adds

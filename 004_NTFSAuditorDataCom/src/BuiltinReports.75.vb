@@ -14,7 +14,6 @@ Imports HfayH
 
 Partial Public Class BuiltinReports
 
-    Public Const ALLOW As String = "$Allow", DENY As String = "$Deny"
 
     ''' <summary>
     ''' Writes effective-access rows for one folder. Each account's rights are built from the

@@ -5,13 +5,6 @@ Imports System.Text
 
 Partial Public Class BuiltinReports
 
-    ''' <summary>
-    ''' Suffix appended to a rule's SID string to build a permission key for an inherited allow
-    ''' rule, e.g. "&lt;sid&gt;$Allow". Explicit rules use the literals "$AllowNI" and "$DenyNI",
-    ''' which are not built from these constants, so changing ALLOW or DENY here would put the two
-    ''' key forms out of step.
-    ''' </summary>
-    Public Const ALLOW As String = "$Allow"
 
 #Region "Effective Permission Without Effective Users in Access Column"
     Async Function ProcessDirectoryForEffectiveFile(ByVal targetDirectory As String, _

@@ -18,10 +18,6 @@ Partial Public Class BuiltinReports
     ''' Instance state that is overwritten for every asset processed.
     ''' </summary>
     Private currentAssetName As String
-    ''' <summary>
-    ''' Suffix for inherited ACEs. Explicit ACEs use the "$AllowNI" and "$DenyNI" literals instead.
-    ''' </summary>
-    Public Const ALLOW As String = "$Allow"
     Private Dic_ReportLevel As Dictionary(Of String, List(Of String))
     ''' <summary>
     ''' Cache of domain controller details keyed by domain name. Entries added in this file use the

@@ -7,11 +7,6 @@ Imports NativeMethods.ADS
 
 Partial Public Class BuiltinReports
 
-    ''' <summary>
-    ''' These values match the key suffixes used below: the key is SID &amp; "$Allow" or SID
-    ''' &amp; "$Deny" for inherited rules, with "NI" appended for rules that are not inherited.
-    ''' </summary>
-    Public Const ALLOW As String = "$Allow"
 
     ''' <summary>
     ''' Reads the folder's ACL and sorts each rule by identity class, by allow or deny, and by
