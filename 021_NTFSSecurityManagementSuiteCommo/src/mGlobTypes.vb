@@ -7,6 +7,11 @@ Imports System.Runtime.InteropServices
 ''' </summary>
 Partial Public Module mGlob
 
+    ' The data folder and resource name a DataHandler instance sets (GStr_Path, GStr_Resource),
+    ' shared by every DataHandler of the process.
+    Public GStr_AppPath As String
+    Public GStr_ResourceName As String
+
     ''' <summary>
     ''' The back end held in ADConnectionManager.BackEndDatabase: 0 is the local Access file, 1 is
     ''' SQL Server.
