@@ -31,26 +31,26 @@ Partial Public Class DataHandler
 		' Jet 4.0 has no 64-bit provider, so this open only succeeds in a 32-bit process.
 		rs.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & sFile)
 		If sType = "Manager Power Search" Then
-			If CheckTableExists(sFile, "tblFolders-PowerSearch-Property") Then
+			If F_TableExists(sFile, "tblFolders-PowerSearch-Property") Then
 				If CheckFieldExists(sFile, "[tblFolders-PowerSearch-Property]", "[Share Path]") = False Then
 					' The 128 passed as the options argument is adExecuteNoRecords. It tells ADO
 					' that the DDL returns no rows, so no Recordset is built.
 					rs.execute("ALTER TABLE [tblFolders-PowerSearch-Property] ADD COLUMN [Share Path] Text(255)", , CShort(128))
 				End If
 			End If
-			If CheckTableExists(sFile, "tblFolders-PowerSearch-Property") Then
+			If F_TableExists(sFile, "tblFolders-PowerSearch-Property") Then
 				If CheckFieldExists(sFile, "[tblFolders-PowerSearch-Property]", "[Full Path]") = False Then
 					rs.execute("ALTER TABLE [tblFolders-PowerSearch-Property] ADD COLUMN [Full Path] memo", , CShort(128))
 				End If
 			End If
-			If CheckTableExists(sFile, "tblFolders-PowerSearch-Security") Then
+			If F_TableExists(sFile, "tblFolders-PowerSearch-Security") Then
 				If CheckFieldExists(sFile, "[tblFolders-PowerSearch-Security]", "[FullFolderPath]") = False Then
 					rs.execute("ALTER TABLE [tblFolders-PowerSearch-Security] ADD COLUMN [FullFolderPath] memo", , CShort(128))
 				End If
 			End If
 			
 			'Added in 7.0.0.92 
-			If CheckTableExists(sFile, "tblFolderLevelsBR") = False Then
+			If F_TableExists(sFile, "tblFolderLevelsBR") = False Then
 				' The table is created only if it is missing. A file that already has it keeps its
 				' old column list, because no column is checked here.
 				rs.execute("Create Table [tblFolderLevelsBR] ([TaskName] Text(255), [Folder Path] Text(255), ReportID Text(50), [Include Upto] YesNo, [Include OnlyOn] YesNo, [Include After] YesNo, [Include LeafNodes] YesNo, [Sub-Folder Levels] Integer, [Suffix Value] Text(3))", , CShort(128))
@@ -62,20 +62,20 @@ Partial Public Class DataHandler
 			rs = Nothing
 			
 		ElseIf sType = "DomainList" Or sType = "ServerList" Then
-			If CheckTableExists(sFile, "tblServers") = True Then
+			If F_TableExists(sFile, "tblServers") = True Then
 				If CheckFieldExists(sFile, "tblServers", "[Server Type]") = False Then
 					rs.execute("alter table tblServers Add [Server Type] Text(15)", , CShort(128))
 				End If
 			End If
 			
-			If CheckTableExists(sFile, "tblDomains") = True Then
+			If F_TableExists(sFile, "tblDomains") = True Then
 				' Unlike the guarded adds, these ALTER COLUMN statements run on every call for any
 				' file that has the table. They stay harmless only while they widen a column to
 				' the same Text(255) size.
 				rs.execute("ALTER TABLE [tblDomains] ALTER COLUMN [Domain Name] Text(255)")
 			End If
 			
-			If CheckTableExists(sFile, "tblServers") = True Then
+			If F_TableExists(sFile, "tblServers") = True Then
 				rs.execute("ALTER TABLE [tblServers] ALTER COLUMN [Domain Name] Text(255)")
 				rs.execute("ALTER TABLE [tblServers] ALTER COLUMN [Host Name] Text(255)")
 			End If
@@ -85,7 +85,7 @@ Partial Public Class DataHandler
 		Else
 			' Every sType other than the two named ones falls through to this branch, which
 			' upgrades the main settings file.
-			If CheckTableExists(sFile, "tblRevokeoptions") = True Then
+			If F_TableExists(sFile, "tblRevokeoptions") = True Then
 				If CheckFieldExists(sFile, "tblRevokeoptions", "[ReplacePermissions]") = False Then
 					rs.execute("alter table tblRevokeoptions Add [ReplacePermissions] Text(3)", , CShort(128))
 				End If
@@ -93,7 +93,7 @@ Partial Public Class DataHandler
 			
 			' A new file gets the full column list. An existing table only has the missing [Old
 			' Permissions] column added.
-			If CheckTableExists(sFile, "tblReplaceSelectedEntries") = False Then
+			If F_TableExists(sFile, "tblReplaceSelectedEntries") = False Then
 				rs.execute("Create Table [tblReplaceSelectedEntries]  (TaskName Text(255), [User Name] Text(255), [Share Path] Text(255), [Old Permissions] Text(255))", , CShort(128))
 			Else
 				If CheckFieldExists(sFile, "tblReplaceSelectedEntries", "[Old Permissions]") = False Then
@@ -101,43 +101,43 @@ Partial Public Class DataHandler
 				End If
 			End If
 			
-			If CheckTableExists(sFile, "tblReplaceAceTypes") = False Then
+			If F_TableExists(sFile, "tblReplaceAceTypes") = False Then
 				rs.execute("Create Table [tblReplaceAceTypes]    ([TaskName] Text(255), [Name] Text(25))", , CShort(128))
 			End If
 			
-			If CheckTableExists(sFile, "tblReplaceApplyontoOption") = False Then
+			If F_TableExists(sFile, "tblReplaceApplyontoOption") = False Then
 				rs.execute("Create Table [tblReplaceApplyontoOption]    ([TaskName] Text(255), [Name] Text(255), [Mode] Text(3))", , CShort(128))
 			End If
 			
 			'ADDED IN VERSION 7.0.0.91
-			If CheckTableExists(sFile, "tbltCustomList") = False Then
+			If F_TableExists(sFile, "tbltCustomList") = False Then
 				rs.execute("Create table tbltCustomList (TaskName Text(255), ReportID Text(50), [NodeText] Text (255), [NodeTag] Text(50))", , CShort(128))
 			End If
 			
-			If CheckTableExists(sFile, "tblHostsListForObjectEnum") = False Then
+			If F_TableExists(sFile, "tblHostsListForObjectEnum") = False Then
 				rs.execute("Create Table [tblHostsListForObjectEnum]     ([TaskName] Text(255), [Host Name] Text(255), [Report Name] Text(50), [Enum Object Type] Text(40),[HostOption] Number,[ProfileName] text(255))", , CShort(128))
 			End If
 			
-			If CheckTableExists(sFile, "tblSharedFoldersList") = False Then
+			If F_TableExists(sFile, "tblSharedFoldersList") = False Then
 				rs.execute("Create Table [tblSharedFoldersList] ([TaskName] Text(255), ReportID Text(50), ServerName TEXT(255),  [Folder Path] TEXT(255), [Folder Level] Integer, [Include subFolders] YesNo,[DomainName] text(255))", , CShort(128))
 			End If
 			
-			If CheckTableExists(sFile, "tblAccountsList") = False Then
+			If F_TableExists(sFile, "tblAccountsList") = False Then
 				rs.execute("Create Table [tblAccountsList]        ([TaskName] Text(255), ReportID Text(50), ServerName TEXT(255),  [Account Name] TEXT(255))", , CShort(128))
 			End If
 			
-			If CheckTableExists(sFile, "tblFolderPermReportLevelOptions") = False Then
+			If F_TableExists(sFile, "tblFolderPermReportLevelOptions") = False Then
 				rs.execute("Create Table [tblFolderPermReportLevelOptions] ([TaskName] Text(255), ReportID Text(50), [Hide Identical Permissions] Text(3),[Include Membership] Text(3),[Include SID] Text(3))", , CShort(128))
 			End If
 			
 			'Added in 7.0.0.92 
-			If CheckTableExists(sFile, "tblScheduleMain") = True Then
+			If F_TableExists(sFile, "tblScheduleMain") = True Then
 				If CheckFieldExists(sFile, "tblScheduleMain", "[TaskType]") = False Then
 					rs.execute("alter table tblScheduleMain Add [TaskType] Text(50)", , CShort(128))
 				End If
 			End If
 			
-			If CheckTableExists(sFile, "tblSchedules") = True Then
+			If F_TableExists(sFile, "tblSchedules") = True Then
 				If CheckFieldExists(sFile, "tblSchedules", "[Option]") = False Then
 					rs.execute("alter table tblSchedules Add [Option] Text(50)", , CShort(128))
 				End If
@@ -147,41 +147,41 @@ Partial Public Class DataHandler
 			' The flag is set only when one of the newer schedule tables is missing, so it marks
 			' the first run on an older file. The migration below then runs once rather than on
 			' every start.
-			If CheckTableExists(sFile, "tblDomainSummaryHostsList") = False Then
+			If F_TableExists(sFile, "tblDomainSummaryHostsList") = False Then
 				bIsScheduleMain = True
 				rs.execute("Create table tblDomainSummaryHostsList ([TaskName] Text(255), [Report Name] Text(80), [Domain Name] Text(255), [Host Name] Text(255))", , CShort(128))
 			End If
 			
-			If CheckTableExists(sFile, "tblDomainScanOption") = False Then
+			If F_TableExists(sFile, "tblDomainScanOption") = False Then
 				bIsScheduleMain = True
 				rs.execute("Create table tblDomainScanOption ([TaskName] Text(255), [Report Name] Text(80), [Domain Name] Text(255), [Scan Option] Integer)", , CShort(128))
 			End If
 			
-			If CheckTableExists(sFile, "tblScheduledReports") = False Then
+			If F_TableExists(sFile, "tblScheduledReports") = False Then
 				bIsScheduleMain = True
 				rs.execute("Create Table [tblScheduledReports]  ([TaskName] Text(255), [Report Name] Text(55), [Export] Text(1), [Export Path] Text(255), [Export Format] Text(25), [Print] Text(1), [Printer] Text(255), [File Name] Text(255), [Report Title] Text(255),[Email] text(6),[Email Format] text(6),[To Address] memo,[From Address] memo,[Mail Subject] Text(255),[Mail Body] memo,[SMTP Server] text(50),[Is Zip] text(6),[Display Name] memo)", , CShort(128))
 			End If
 			
-			If CheckTableExists(sFile, "tblManagerSharedFoldersList") = False Then
+			If F_TableExists(sFile, "tblManagerSharedFoldersList") = False Then
 				rs.execute("Create Table [tblManagerSharedFoldersList] ([TaskName] Text(255), ReportID Text(50), ServerName TEXT(255),  [Folder Path] TEXT(255), [Folder Level] Integer, [Include subFolders] YesNo,[DomainName] text(255))", , CShort(128))
 			End If
 			
-			If CheckTableExists(sFile, "tblManagerAccountsList") = False Then
+			If F_TableExists(sFile, "tblManagerAccountsList") = False Then
 				rs.execute("Create Table [tblManagerAccountsList]        ([TaskName] Text(255), ReportID Text(50), ServerName TEXT(255),  [Account Name] TEXT(255))", , CShort(128))
 			End If
 
-            If CheckTableExists(sFile, "tblManagerPermissions") = False Then
+            If F_TableExists(sFile, "tblManagerPermissions") = False Then
                 rs.execute("Create Table [tblManagerPermissions]        ([TaskName] Text(255),  [Permissions] TEXT(255))", , CShort(128))
             End If
-			If CheckTableExists(sFile, "tblManagerAceTypes") = False Then
+			If F_TableExists(sFile, "tblManagerAceTypes") = False Then
 				rs.execute("Create Table [tblManagerAceTypes]    ([TaskName] Text(255), [Name] Text(25))", , CShort(128))
 			End If
 			
-			If CheckTableExists(sFile, "tblManagerApplyontoOption") = False Then
+			If F_TableExists(sFile, "tblManagerApplyontoOption") = False Then
 				rs.execute("Create Table [tblManagerApplyontoOption]    ([TaskName] Text(255), [Name] Text(255), [Mode] Text(3))", , CShort(128))
 			End If
 			
-			If CheckTableExists(sFile, "tblManagerSelectedApplyRules") = True Then
+			If F_TableExists(sFile, "tblManagerSelectedApplyRules") = True Then
 				If CheckFieldExists(sFile, "tblManagerSelectedApplyRules", "[ExportPermissions]") = False Then
 					rs.execute("alter table tblManagerSelectedApplyRules Add [ExportPermissions] Text(3)", , CShort(128))
 				End If
@@ -189,7 +189,7 @@ Partial Public Class DataHandler
 				rs.execute("Create Table [tblManagerSelectedApplyRules]    ([TaskName] Text(255), [ResetAllAccountMode] Text(3), [ResetExistAccountMode] Text(3), [ModifyExistAccountMode] Text(3), [RemoveExplicitAccount] Text(3), [IncludeDescendants] Text(3), [ExportPermissions] Text(3), [AllowInheritance] Text(3), [CopyInheritance] Text(3), [RemoveInheritance] Text(3))", , CShort(128))
 			End If
 			
-			If CheckTableExists(sFile, "tblRevokeManageroptions") = False Then
+			If F_TableExists(sFile, "tblRevokeManageroptions") = False Then
 				rs.execute("Create Table [tblRevokeManageroptions] ([TaskName] Text(255),[RevokeAllAccount] Text(3),[RevokeSelectedAccount] Text(3),[RevokeAllAccountsoption] Text(3),[RevokeSelectedAccountsoption] Text(3),[RevokeAllpermissions] Text(3),[RevokeSelectedpermissions] Text(3),[ExactPermissionMode] Text(3),[RevokeOrphanedAccount] Text(3), [ReplacePermissions] Text(3))", , CShort(128))
 			Else
 				If CheckFieldExists(sFile, "tblRevokeManageroptions", "[ReplacePermissions]") = False Then
@@ -197,15 +197,15 @@ Partial Public Class DataHandler
 				End If
 			End If
 			
-			If CheckTableExists(sFile, "tblManagerReplaceAceTypes") = False Then
+			If F_TableExists(sFile, "tblManagerReplaceAceTypes") = False Then
 				rs.execute("Create Table [tblManagerReplaceAceTypes]    ([TaskName] Text(255), [Name] Text(25))", , CShort(128))
 			End If
 			
-			If CheckTableExists(sFile, "tblManagerReplaceApplyontoOption") = False Then
+			If F_TableExists(sFile, "tblManagerReplaceApplyontoOption") = False Then
 				rs.execute("Create Table [tblManagerReplaceApplyontoOption]    ([TaskName] Text(255), [Name] Text(255), [Mode] Text(3))", , CShort(128))
 			End If
 			
-			If CheckTableExists(sFile, "tblManagerReplaceSelectedEntries") = False Then
+			If F_TableExists(sFile, "tblManagerReplaceSelectedEntries") = False Then
 				rs.execute("Create Table [tblManagerReplaceSelectedEntries]  (TaskName Text(255), [User Name] Text(255), [Share Path] Text(255))", , CShort(128))
 			Else
 				If CheckFieldExists(sFile, "tblManagerReplaceSelectedEntries", "[Old Permissions]") = False Then
@@ -213,34 +213,34 @@ Partial Public Class DataHandler
 				End If
 			End If
 			
-			If CheckTableExists(sFile, "tblRevokeManagerOrphanedSIDs") = False Then
+			If F_TableExists(sFile, "tblRevokeManagerOrphanedSIDs") = False Then
 				rs.execute("Create Table [tblRevokeManagerOrphanedSIDs] ([TaskName] Text(255), [SID] Text(255))", , CShort(128))
 			End If
 			
-			If CheckTableExists(sFile, "tblRevokeManagerSharedFoldersList") = False Then
+			If F_TableExists(sFile, "tblRevokeManagerSharedFoldersList") = False Then
 				rs.execute("Create Table [tblRevokeManagerSharedFoldersList] ([TaskName] Text(255), ReportID Text(50), ServerName TEXT(255),  [Folder Path] TEXT(255), [Folder Level] Integer, [Include subFolders] YesNo,  [Include Files] YesNo, [DomainName] text(255))", , CShort(128))
 			End If
 			
-			If CheckTableExists(sFile, "tblRevokeManagerAccountsList") = False Then
+			If F_TableExists(sFile, "tblRevokeManagerAccountsList") = False Then
 				rs.execute("Create Table [tblRevokeManagerAccountsList]        ([TaskName] Text(255), ReportID Text(50), ServerName TEXT(255),  [Account Name] TEXT(255))", , CShort(128))
 			End If
 
-            If CheckTableExists(sFile, "tblRevokeManagerPermissions") = False Then
+            If F_TableExists(sFile, "tblRevokeManagerPermissions") = False Then
                 rs.execute("Create Table [tblRevokeManagerPermissions]        ([TaskName] Text(255),  [Permissions] TEXT(255))", , CShort(128))
             End If
-			If CheckTableExists(sFile, "tblRevokeManagerAceTypes") = False Then
+			If F_TableExists(sFile, "tblRevokeManagerAceTypes") = False Then
 				rs.execute("Create Table [tblRevokeManagerAceTypes]    ([TaskName] Text(255), [Name] Text(25))", , CShort(128))
 			End If
 			
-			If CheckTableExists(sFile, "tblRevokeManagerFolderSearch") = False Then
+			If F_TableExists(sFile, "tblRevokeManagerFolderSearch") = False Then
 				rs.execute("Create Table [tblRevokeManagerFolderSearch]   ([TaskName] Text(255), [SearchStartString] Text(255), [SearchEndString] Text(255))", , CShort(128))
 			End If
 			
-			If CheckTableExists(sFile, "tblRevokeManagerFolderLevels") = False Then
+			If F_TableExists(sFile, "tblRevokeManagerFolderLevels") = False Then
 				rs.execute("Create Table [tblRevokeManagerFolderLevels] ([TaskName] Text(255),[ApplyUptoNlevel] Text(3),[ApplyonNlevel] Text(3),[ApplyafterNlevel] Text(3),[ApplyLeafNodes] Text(3),[Subfolderlevel] Integer,[RevokeSuffix] Text(3))", , CShort(128))
 			End If
 			
-			If CheckTableExists(sFile, "tblManagerScheduledReports") = False Then
+			If F_TableExists(sFile, "tblManagerScheduledReports") = False Then
 				bIsScheduleMain = True
 				rs.execute("Create Table [tblManagerScheduledReports]  ([TaskName] Text(255), [Report Name] Text(55), [Export] Text(1), [Export Path] Text(255), [Export Format] Text(25), [File Name] Text(255), [Report Title] Text(255))", , CShort(128))
 			End If
@@ -268,42 +268,42 @@ Partial Public Class DataHandler
 				' When no schedule table was created, the file is already on the newer layout.
 				' Here only the name columns are widened to Text(255), the same way as in the
 				' server list branch.
-				If CheckTableExists(sFile, "tblDomainSummaryHostsList") = True Then
+				If F_TableExists(sFile, "tblDomainSummaryHostsList") = True Then
 					rs.execute("ALTER TABLE [tblDomainSummaryHostsList] ALTER COLUMN [Domain Name] Text(255)")
 					rs.execute("ALTER TABLE [tblDomainSummaryHostsList] ALTER COLUMN [Host Name] Text(255)")
 				End If
 				
-				If CheckTableExists(sFile, "tblDomainScanOption") = True Then
+				If F_TableExists(sFile, "tblDomainScanOption") = True Then
 					rs.execute("ALTER TABLE [tblDomainScanOption] ALTER COLUMN [Domain Name] Text(255)")
 				End If
 			End If
 			
-			If CheckTableExists(sFile, "tblRegKeyHistory") = False Then
+			If F_TableExists(sFile, "tblRegKeyHistory") = False Then
 				' SNo and Key Root are plain Number columns with no key or index, so this
 				' statement puts no uniqueness rule on them.
 				rs.execute("Create Table [tblRegKeyHistory] ([SNo] Number, [Key Root] Number, [Key Name] Memo)", , CShort(128))
 			End If
 			
-			If CheckTableExists(sFile, "tblTipSetting") = False Then
+			If F_TableExists(sFile, "tblTipSetting") = False Then
 				rs.execute("Create Table [tblTipSetting]       ([ShowTips] Text(1))", , CShort(128))
 			End If
 			
-			If CheckTableExists(sFile, "tblCustomPropertySettings") = False Then
+			If F_TableExists(sFile, "tblCustomPropertySettings") = False Then
 				rs.execute("Create Table [tblCustomPropertySettings] ([Property Name] Text(50), [Property Value] Text(50))", , CShort(128))
 			End If
 			
-			If CheckTableExists(sFile, "tblUsefulKeys") = False Then
+			If F_TableExists(sFile, "tblUsefulKeys") = False Then
 				rs.execute("create table [tblUsefulKeys] ([Key Name] Text(255))", , CShort(128))
 			End If
             
-			If CheckTableExists(sFile, "tblCriteria1") = False Then
+			If F_TableExists(sFile, "tblCriteria1") = False Then
 				rs.execute("Create table tblCriteria1 (TaskName Text(255), ReportID Text(50), [Criteria1] Text (255))", , CShort(128))
 			End If
-			If CheckTableExists(sFile, "tblCriteria2") = False Then
+			If F_TableExists(sFile, "tblCriteria2") = False Then
 				rs.execute("Create table tblCriteria2 (TaskName Text(255), ReportID Text(50), [Criteria2] Text (255))", , CShort(128))
 			End If
 			
-			If CheckTableExists(sFile, "tblReportHostInputSettings") = False Then
+			If F_TableExists(sFile, "tblReportHostInputSettings") = False Then
 				rs.execute("Create table [tblReportHostInputSettings] ([Domain Name] Text(255), [TaskName] Text(255), [Report Name] Text(55), [Host Input Option] Number, [Profile Name] Text(150), [Profile Type] Number)", , CShort(128))
 			End If
 			
@@ -311,11 +311,11 @@ Partial Public Class DataHandler
 				rs.execute("ALTER TABLE tblSchedules ADD [Host Input Option] Number", , CShort(128))
 			End If
 			
-			If CheckTableExists(sFile, "tblFilter") = True Then
+			If F_TableExists(sFile, "tblFilter") = True Then
 				rs.execute("ALTER TABLE [tblFilter] ALTER COLUMN [Host Name] Text(255)")
 			End If
 			
-			If CheckTableExists(sFile, "tblCustomView") = True Then
+			If F_TableExists(sFile, "tblCustomView") = True Then
 				rs.execute("ALTER TABLE [tblCustomView] ALTER COLUMN [Host Name] Text(255)")
 			End If
 			' Nothing in this sub uses the connection after this point. Setting rs to Nothing

@@ -20,12 +20,12 @@ Partial Public Class DataHandler
             ' to the Catch block, and nothing is seeded.
             objConn = CreateObject("ADODB.Connection")
             objRst = CreateObject("ADODB.Recordset")
-            If mADO.OpenConnection(objConn, mGlob.CurrentPath("Archive.src", True)) Then
+            If mGlob.OpenConnection(objConn, mGlob.CurrentPath("Archive.src", True)) Then
                 ' Seeding runs only when both EOF and BOF are true, which for a freshly opened
                 ' recordset means the table has no rows. An existing or partially filled table is
                 ' never added to, so rows are not duplicated on later runs. AndAlso skips the
                 ' EOF/BOF read when the recordset failed to open.
-                If mADO.OpenRecordSet(objRst, "Select * from tblPrimaryKeyList", objConn, enuCursorType.adOpenForwardOnly, enuLockType.adLockOptimistic, enuCursorLocation.adUseServer) AndAlso ((objRst.EOF) And (objRst.bof)) Then
+                If mGlob.OpenRecordSet(objRst, "Select * from tblPrimaryKeyList", objConn, enuCursorType.adOpenForwardOnly, enuLockType.adLockOptimistic, enuCursorLocation.adUseServer) AndAlso ((objRst.EOF) And (objRst.bof)) Then
                     ' Each insert gives its values by position: report name, report type, then ten
                     ' key column slots, with '' marking an unused slot. There is no column list,
                     ' so the table must keep exactly twelve columns in this order, and adding or
@@ -144,11 +144,11 @@ Partial Public Class DataHandler
                 End If
                 ' The recordset is closed before the connection it was opened on. This runs
                 ' whether or not the table was seeded.
-                Call mADO.CloseRecordset(objRst, True)
-                Call mADO.CloseConnection(objConn)
+                Call mGlob.CloseRecordset(objRst, True)
+                Call mGlob.CloseConnection(objConn)
             Else
                 ' The recordset was never opened on this path, so only the connection is closed.
-                Call mADO.CloseConnection(objConn)
+                Call mGlob.CloseConnection(objConn)
             End If
         Catch ex As Exception
             ' Inside a Catch block, VB fills Err from the caught exception, so the number and

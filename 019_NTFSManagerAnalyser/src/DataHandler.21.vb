@@ -18,7 +18,7 @@ Partial Public Class DataHandler
         Dim bolAddDateTimeCols As Boolean     'Flag added for Ticker ID 35453 - CheckScheduleNewTablesSQL function in datahandler module does not add the datetime columns
         Try
 
-            If ADConnectionManager.BackEndDatabase = BackEndStore.SQLServer Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' If the open fails, the method returns with nothing changed and nothing logged
                 ' here. The Finally block still runs.
                 If Not OpenDBConnectionEx(Conn, DestFile) Then
@@ -31,8 +31,8 @@ Partial Public Class DataHandler
                     ' The DomainList and ServerList projects only get the server and domain column
                     ' changes below. They leave before any task, schedule or report table is
                     ' checked.
-                    If CheckTableExistsEx(DestFile, "tblServers") Then
-                        If Not CheckColumnExistsEx(DestFile, "tblServers", "[Server Type]") Then
+                    If F_TableExists(DestFile, "tblServers") Then
+                        If Not CheckFieldExists(DestFile, "tblServers", "[Server Type]") Then
                             ' Option 128 is ADO's adExecuteNoRecords. The statement returns no
                             ' rows, so no recordset is built. Every create and add in this method
                             ' passes the same option.
@@ -42,7 +42,7 @@ Partial Public Class DataHandler
 
 
                     'Ticker ID 35329
-                    If CheckTableExistsEx(DestFile, "tblDomains") Then
+                    If F_TableExists(DestFile, "tblDomains") Then
                         ' Runs on every call while the table exists. Altering a column to the size
                         ' it already has changes nothing, so the statement can be repeated.
                         Conn.Execute("ALTER TABLE [tblDomains] ALTER COLUMN [Domain Name] nvarchar(255)")
@@ -50,7 +50,7 @@ Partial Public Class DataHandler
                     End If
 
                     'Ticker ID 35330
-                    If CheckTableExistsEx(DestFile, "tblServers") Then
+                    If F_TableExists(DestFile, "tblServers") Then
                         Conn.Execute("ALTER TABLE [tblServers] ALTER COLUMN [Domain Name] nvarchar(255)")
                         Conn.Execute("ALTER TABLE [tblServers] ALTER COLUMN [Host Name] nvarchar(255)")
                     End If
@@ -63,43 +63,43 @@ Partial Public Class DataHandler
                 Else
                     'ticket id 5048
                     'ticket id 1176
-                    If Not CheckTableExistsEx(DestFile, "tbltCustomList") Then
+                    If Not F_TableExists(DestFile, "tbltCustomList") Then
                         Conn.Execute("Create table tbltCustomList (TaskName nvarchar(255), ReportID nvarchar(50), [NodeText] nvarchar (255), [NodeTag] nvarchar(50))", , 128S)
                     End If
 
                     'Check for Min Version 3.1 tables
-                    If Not CheckTableExistsEx(DestFile, "tblHostsListForObjectEnum") Then
+                    If Not F_TableExists(DestFile, "tblHostsListForObjectEnum") Then
                         Conn.Execute("Create Table [tblHostsListForObjectEnum]     ([TaskName] nvarchar(255), [Host Name] nvarchar(255), [Report Name] nvarchar(50), [Enum Object Type] nvarchar(40),[HostOption] Integer,[ProfileName] nvarchar(255))", , 128S)
                     End If
 
-                    If Not CheckTableExistsEx(DestFile, "tblSharedFoldersList") Then
+                    If Not F_TableExists(DestFile, "tblSharedFoldersList") Then
                         Conn.Execute("Create Table [tblSharedFoldersList] ([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Integer, [Include subFolders] Bit,[DomainName] nvarchar(255))", , 128S)
                     End If
 
-                    If Not CheckTableExistsEx(DestFile, "tblAccountsList") Then
+                    If Not F_TableExists(DestFile, "tblAccountsList") Then
                         Conn.Execute("Create Table [tblAccountsList]        ([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Account Name] nvarchar(255))", , 128S)
                     End If
 
-                    If Not CheckTableExistsEx(DestFile, "tblManagerSharedFoldersList") Then
+                    If Not F_TableExists(DestFile, "tblManagerSharedFoldersList") Then
                         Conn.Execute("Create Table [tblManagerSharedFoldersList] ([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Integer, [Include subFolders] Bit,[DomainName] nvarchar(255))", , 128S)
                     End If
 
-                    If Not CheckTableExistsEx(DestFile, "tblManagerAccountsList") Then
+                    If Not F_TableExists(DestFile, "tblManagerAccountsList") Then
                         Conn.Execute("Create Table [tblManagerAccountsList]        ([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Account Name] nvarchar(255))", , 128S)
                     End If
-                    If Not CheckTableExistsEx(DestFile, "tblManagerPermissions") Then
+                    If Not F_TableExists(DestFile, "tblManagerPermissions") Then
                         Conn.Execute("Create Table [tblManagerPermissions]        ([TaskName] nvarchar(255),  [Permissions] nvarchar(255))", , 128S)
                     End If
-                    If Not CheckTableExistsEx(DestFile, "tblManagerAceTypes") Then
+                    If Not F_TableExists(DestFile, "tblManagerAceTypes") Then
                         Conn.Execute("Create Table [tblManagerAceTypes]        ([TaskName] nvarchar(255),  [Name] nvarchar(25))", , 128S)
                     End If
                     'Ticker Id : 29555 - Task Name does not appears in the list, if you have saved a task with name a-1.xml
-                    If Not CheckTableExistsEx(DestFile, "tblManagerApplyontoOption") Then
+                    If Not F_TableExists(DestFile, "tblManagerApplyontoOption") Then
                         Conn.Execute("Create Table [tblManagerApplyontoOption]        ([TaskName] nvarchar(255),  [Name] nvarchar(255),  [Mode] nvarchar(3))", , 128S)
                     End If
                     'Revoke SharedFolder
-                    If CheckTableExistsEx(DestFile, "tblManagerSelectedApplyRules") Then
-                        If Not CheckColumnExistsEx(DestFile, "tblManagerSelectedApplyRules", "[ExportPermissions]") Then
+                    If F_TableExists(DestFile, "tblManagerSelectedApplyRules") Then
+                        If Not CheckFieldExists(DestFile, "tblManagerSelectedApplyRules", "[ExportPermissions]") Then
                             Conn.Execute("alter table tblManagerSelectedApplyRules Add [ExportPermissions] nvarchar(3)", , 128S)
                         End If
                     Else
@@ -122,7 +122,7 @@ Partial Public Class DataHandler
                     End If
 
                     'Revoke permission
-                    If Not CheckTableExistsEx(DestFile, "tblRevokeManageroptions") Then
+                    If Not F_TableExists(DestFile, "tblRevokeManageroptions") Then
                         Conn.Execute("Create Table [tblRevokeManageroptions] " & _
                         "([TaskName] nvarchar(255)," & _
                         "[RevokeAllAccount] nvarchar(3)," & _
@@ -136,32 +136,32 @@ Partial Public Class DataHandler
                     End If
 
                     ''Check manager table as that table gets created while frist revoke permission
-                    If Not CheckTableExistsEx(DestFile, "tblRevokeManagerOrphanedSIDs") Then
+                    If Not F_TableExists(DestFile, "tblRevokeManagerOrphanedSIDs") Then
                         Conn.Execute("Create Table [tblRevokeManagerOrphanedSIDs] " & _
                         "([TaskName] nvarchar(255), " & _
                          "[SID] nvarchar(255))", , 128S)
                     End If
 
 
-                    If Not CheckTableExistsEx(DestFile, "tblRevokeManagerSharedFoldersList") Then
+                    If Not F_TableExists(DestFile, "tblRevokeManagerSharedFoldersList") Then
                         Conn.Execute("Create Table [tblRevokeManagerSharedFoldersList] " & _
                                                      "([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Integer, [Include subFolders] YesNo,  [Include Files] YesNo, [DomainName] nvarchar(255))", , 128S)
                     End If
 
-                    If Not CheckTableExistsEx(DestFile, "tblRevokeManagerAccountsList") Then
+                    If Not F_TableExists(DestFile, "tblRevokeManagerAccountsList") Then
                         Conn.Execute("Create Table [tblRevokeManagerAccountsList]        ([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Account Name] nvarchar(255))", , 128S)
                     End If
 
-                    If Not CheckTableExistsEx(DestFile, "tblRevokeManagerPermissions") Then
+                    If Not F_TableExists(DestFile, "tblRevokeManagerPermissions") Then
                         Conn.Execute("Create Table [tblRevokeManagerPermissions]        ([TaskName] nvarchar(255),  [Permissions] nvarchar(255))", , 128S)
                     End If
-                    If Not CheckTableExistsEx(DestFile, "tblRevokeManagerAceTypes") Then
+                    If Not F_TableExists(DestFile, "tblRevokeManagerAceTypes") Then
                         Conn.Execute("Create Table [tblRevokeManagerAceTypes]    ([TaskName] nvarchar(255), [Name] nvarchar(25))", , 128S)
                     End If
-                    If Not CheckTableExistsEx(DestFile, "tblRevokeManagerFolderSearch") Then
+                    If Not F_TableExists(DestFile, "tblRevokeManagerFolderSearch") Then
                         Conn.Execute("Create Table [tblRevokeManagerFolderSearch]   ([TaskName] nvarchar(255), [SearchStartString] nvarchar(255), [SearchEndString] nvarchar(255))", , 128S)
                     End If
-                    If Not CheckTableExistsEx(DestFile, "tblRevokeManagerFolderLevels") Then
+                    If Not F_TableExists(DestFile, "tblRevokeManagerFolderLevels") Then
                         Conn.Execute("Create Table [tblRevokeManagerFolderLevels] " & _
                             "([TaskName] nvarchar(255)," & _
                             "[ApplyUptoNlevel] nvarchar(3)," & _
@@ -173,27 +173,27 @@ Partial Public Class DataHandler
                     End If
                     'Shared folder
 
-                    If Not CheckTableExistsEx(DestFile, "tblManagerScheduledReports") Then
+                    If Not F_TableExists(DestFile, "tblManagerScheduledReports") Then
                         bolAddDateTimeCols = True
                         Conn.Execute("Create Table [tblManagerScheduledReports]  ([TaskName] nvarchar(255), [Report Name] nvarchar(55), [Export] nvarchar(1), [Export Path] nvarchar(255), [Export Format] nvarchar(25), [File Name] nvarchar(255), [Report Title] nvarchar(255))", , 128S)
                     End If
 
-                    If Not CheckTableExistsEx(DestFile, "tblFolderPermReportLevelOptions") Then
+                    If Not F_TableExists(DestFile, "tblFolderPermReportLevelOptions") Then
                         Conn.Execute("Create Table [tblFolderPermReportLevelOptions] ([TaskName] nvarchar(255), ReportID nvarchar(50), [Hide Identical Permissions] nvarchar(3),[Include Membership] nvarchar(3),[Include SID] nvarchar(3))", , 128S)
                     End If
 
 
                     'Check for Min Version 3.1 tables
                     'Ticker Id 30733 - the servertype property for domains are not expanded automatically
-                    If CheckTableExistsEx(DestFile, "tblScheduleMain") Then
-                        If Not CheckColumnExistsEx(DestFile, "tblScheduleMain", "[TaskType]") Then
+                    If F_TableExists(DestFile, "tblScheduleMain") Then
+                        If Not CheckFieldExists(DestFile, "tblScheduleMain", "[TaskType]") Then
                             Conn.Execute("alter table tblScheduleMain Add [TaskType] nvarchar(50)", , 128S)
                         End If
                     End If
 
                     'Check for Min Version 3.2 tables
-                    If CheckTableExistsEx(DestFile, "tblSchedules") Then
-                        If Not CheckColumnExistsEx(DestFile, "tblSchedules", "[Option]") Then
+                    If F_TableExists(DestFile, "tblSchedules") Then
+                        If Not CheckFieldExists(DestFile, "tblSchedules", "[Option]") Then
                             Conn.Execute("alter table tblSchedules Add [Option] nvarchar(50)", , 128S)
                         End If
                     End If
@@ -201,18 +201,18 @@ Partial Public Class DataHandler
                     'Scheduler New Table And frequent Changes
                     bolAddDateTimeCols = False
                     'Added Ticket ID: 35532 - New table named tblDomainSummaryHostsList  is added.
-                    If Not CheckTableExistsEx(DestFile, "tblDomainSummaryHostsList") Then
+                    If Not F_TableExists(DestFile, "tblDomainSummaryHostsList") Then
                         bolAddDateTimeCols = True
                         Conn.Execute("Create table tblDomainSummaryHostsList ([TaskName] nvarchar(255), [Report Name] nvarchar(80), [Domain Name] nvarchar(255), [Host Name] nvarchar(255))", , 128S)
                     End If
 
                     'Added Ticket ID: 35532 - New table named tblDomainScanOption  is added.
-                    If Not CheckTableExistsEx(DestFile, "tblDomainScanOption") Then
+                    If Not F_TableExists(DestFile, "tblDomainScanOption") Then
                         bolAddDateTimeCols = True
                         Conn.Execute("Create table tblDomainScanOption ([TaskName] nvarchar(255), [Report Name] nvarchar(80), [Domain Name] nvarchar(255), [Scan Option] Integer)", , 128S)
                     End If
 
-                    If Not CheckTableExistsEx(DestFile, "tblScheduledReports") Then
+                    If Not F_TableExists(DestFile, "tblScheduledReports") Then
                         'Ticker ID:35453 - Added  two more columns "[Email Format] nvarchar (6), [Email] nvarchar (6) in older schedule task for easy migration in the tblScheduledReports
                         bolAddDateTimeCols = True
                         ' The address, body and display name columns use nvarchar(max). This lifts
@@ -249,7 +249,7 @@ Partial Public Class DataHandler
 
                     Else
                         'to handle issue:118
-                        If CheckTableExistsEx(DestFile, "tblDomainSummaryHostsList") Then
+                        If F_TableExists(DestFile, "tblDomainSummaryHostsList") Then
                             ' Reached when all three scheduler tables already existed. Widening to
                             ' nvarchar(255) keeps the stored values. Repeating it on later calls
                             ' changes nothing, since the column is then already that size.
@@ -259,55 +259,55 @@ Partial Public Class DataHandler
                         End If
 
                         'Ticker ID:21296, 39310
-                        If CheckTableExistsEx(DestFile, "tblDomainScanOption") Then
+                        If F_TableExists(DestFile, "tblDomainScanOption") Then
                             Conn.Execute("ALTER TABLE [tblDomainScanOption] ALTER COLUMN [Domain Name] nvarchar(255)")
                         End If
                     End If
 
                     'Registry Tables
-                    If Not CheckTableExistsEx(DestFile, "tblRegKeyHistory") Then
+                    If Not F_TableExists(DestFile, "tblRegKeyHistory") Then
                         Conn.Execute("Create Table [tblRegKeyHistory] ([SNo] Integer, [Key Root] Integer, [Key Name] nvarchar(max))", , 128S)
                     End If
 
-                    If Not CheckTableExistsEx(DestFile, "tblTipSetting") Then
+                    If Not F_TableExists(DestFile, "tblTipSetting") Then
                         Conn.Execute("Create Table [tblTipSetting]       ([ShowTips] nvarchar(1))", , 128S)
                     End If
 
-                    If Not CheckTableExistsEx(DestFile, "tblCustomPropertySettings") Then
+                    If Not F_TableExists(DestFile, "tblCustomPropertySettings") Then
                         Conn.Execute("Create Table [tblCustomPropertySettings] ([Property Name] nvarchar(50), [Property Value] nvarchar(50))", , 128S)
                     End If
 
-                    If Not CheckTableExistsEx(DestFile, "tblUsefulKeys") Then
+                    If Not F_TableExists(DestFile, "tblUsefulKeys") Then
                         Conn.Execute("create table [tblUsefulKeys] ([Key Name] nvarchar(255))", , 128S)
                     End If
 
                     'Check tables for menu
-                    If Not CheckTableExistsEx(DestFile, "tblCriteria1") Then
+                    If Not F_TableExists(DestFile, "tblCriteria1") Then
                         Conn.Execute("Create table tblCriteria1 (TaskName nvarchar(255), ReportID nvarchar(50), [Criteria1] nvarchar (255))", , 128S)
                     End If
 
-                    If Not CheckTableExistsEx(DestFile, "tblCriteria2") Then
+                    If Not F_TableExists(DestFile, "tblCriteria2") Then
                         Conn.Execute("Create table tblCriteria2 (TaskName nvarchar(255), ReportID nvarchar(50), [Criteria2] nvarchar (255))", , 128S)
                     End If
 
                     'Table for check report result hosts
-                    If Not CheckTableExistsEx(DestFile, "tblReportHostInputSettings") Then
+                    If Not F_TableExists(DestFile, "tblReportHostInputSettings") Then
                         Conn.Execute("Create table [tblReportHostInputSettings] ([Domain Name] nvarchar(255), [TaskName] nvarchar(255), [Report Name] nvarchar(55), [Host Input Option] Integer, [Profile Name] nvarchar(150), [Profile Type] Integer)", , 128S)
                     End If
 
                     'Ticker ID: 41130 - Auto Enum Dialog doesn't populate the saved report results hosts
-                    If Not CheckColumnExistsEx(DestFile, "tblSchedules", "[Host Input Option]") Then
+                    If Not CheckFieldExists(DestFile, "tblSchedules", "[Host Input Option]") Then
                         Conn.Execute("ALTER TABLE tblSchedules ADD [Host Input Option] Integer", , 128S)
                     End If
 
                     'Ticker ID: 41479, 42441 - timebomb due to host size exceeds criteria 1 size
-                    If CheckTableExistsEx(DestFile, "tblFilter") Then
+                    If F_TableExists(DestFile, "tblFilter") Then
                         ' Host Name in the filter and custom view tables is widened to the
                         ' nvarchar(255) used by the host columns elsewhere. This runs on every
                         ' call and can be repeated.
                         Conn.Execute("ALTER TABLE [tblFilter] ALTER COLUMN [Host Name] nvarchar(255)")
                     End If
-                    If CheckTableExistsEx(DestFile, "tblCustomView") Then
+                    If F_TableExists(DestFile, "tblCustomView") Then
                         Conn.Execute("ALTER TABLE [tblCustomView] ALTER COLUMN [Host Name] nvarchar(255)")
                     End If
 

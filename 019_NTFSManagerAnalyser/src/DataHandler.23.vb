@@ -54,7 +54,7 @@ Partial Public Class DataHandler
             ' The return value starts as the database-existence result. The early path below
             ' reuses it as a flag, and it is only overwritten with False just before the creation
             ' step.
-            CheckSQLDBTables = objCommon.CheckSQLExistence(lStr_TableSplitName)
+            CheckSQLDBTables = mGlob.CheckSQLExistence(lStr_TableSplitName)
             lstr_TableName = GetTableResName(AStr_Resource)
 
             ' Only these seven resources get the path for an already existing database. Every
@@ -77,7 +77,7 @@ Partial Public Class DataHandler
                         ' creation step uses the same call to decide whether to build the whole
                         ' set. When it returns False here, the database exists and the tables are
                         ' built further down.
-                        If IsTableExists(lObj_ADOCn, lstr_TableName) Then
+                        If ResourceTableExistsSQL(lObj_ADOCn, lstr_TableName) Then
                             ' MakeTablesWithResource runs for all seven resources whose tables
                             ' already exist, DomainList and ServerList included. For the other
                             ' five it runs before AlterTableColumns.
@@ -135,7 +135,7 @@ Partial Public Class DataHandler
                 ' the failure is only logged through the Catch.
                 Select Case AStr_Resource
                     Case "DomainList", "ServerList"
-                        If IsTableExists(lObj_DBCommand, lstr_TableName) = False Then
+                        If ResourceTableExistsSQL(lObj_DBCommand, lstr_TableName) = False Then
 
                             ' adExecuteNoRecords tells ADO the statement returns no rows, so no
                             ' Recordset is built, and the empty second argument skips the
@@ -162,7 +162,7 @@ Partial Public Class DataHandler
                     ' All five resources build this identical table set, each under the prefix
                     ' GetTableResName gives for the resource passed in.
                     Case "Filter", "CustomView", "CustomReport", "Favorites", "Schedule"
-                        If IsTableExists(lObj_DBCommand, lstr_TableName) = False Then
+                        If ResourceTableExistsSQL(lObj_DBCommand, lstr_TableName) = False Then
                             'Filter table holds the details of the criterias which are used for filtering the reports.And it holds the informations like Resource Type---Level String----Table Name.
                             lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblFilter]([RLevel] nvarchar(255), [Domain Name] nvarchar(255), [Host Name] nvarchar(255), [STab] nvarchar(255), [Sno] Integer, [Conditions] nvarchar(max))", , adExecuteNoRecords)
 
@@ -295,7 +295,7 @@ Partial Public Class DataHandler
                     ' subset of the Filter-group tables, with matching column definitions, under
                     ' its own prefix.
                     Case "TempScheduleInfo"
-                        If IsTableExists(lObj_DBCommand, lstr_TableName) = False Then
+                        If ResourceTableExistsSQL(lObj_DBCommand, lstr_TableName) = False Then
 
                             ' The column list and order match the Filter-group tblScheduledReports
                             ' exactly.
@@ -346,7 +346,7 @@ Partial Public Class DataHandler
                     ' Domains builds the default tables through MakeDefaultSQLTablesWithRes first
                     ' and its own tables afterwards.
                     Case "Domains"
-                        If Not IsTableExists(lObj_DBCommand, lstr_TableName) Then
+                        If Not ResourceTableExistsSQL(lObj_DBCommand, lstr_TableName) Then
 
                             MakeDefaultSQLTablesWithRes(lObj_DBCommand, lStr_TableSplitName, lstr_TableName)
                             ' tblDomainSummary table contains the information abouth the domainname and hostname can access form domain
@@ -373,7 +373,7 @@ Partial Public Class DataHandler
                     ' Host Name but no Domain Name, unlike the Domains versions of tblDisk,
                     ' tblDiskSecurity and tblOther.
                     Case "Resources", "Shares and Resources"
-                        If Not IsTableExists(lObj_DBCommand, lstr_TableName) Then
+                        If Not ResourceTableExistsSQL(lObj_DBCommand, lstr_TableName) Then
 
                             ' As in Domains, the default tables come first here. Enumerator calls
                             ' MakeDefaultSQLTablesWithRes after its own tables instead.
@@ -409,14 +409,14 @@ Partial Public Class DataHandler
                     ' EvalSettings holds a single table. Its Domain Name column allows 32
                     ' characters, against 255 for the DNS name beside it.
                     Case "EvalSettings"
-                        If Not IsTableExists(lObj_DBCommand, lstr_TableName) Then
+                        If Not ResourceTableExistsSQL(lObj_DBCommand, lstr_TableName) Then
 
                             ' tblEvalInfo store the informations about the functional domain and its DNS names
                             lObj_DBCommand.Execute("Create Table   [" & lstr_TableName & "tblEvalInfo] ([Domain Name] nvarchar(32), [Domain DNS Name] nvarchar(255))", , adExecuteNoRecords)
 
                         End If
                     Case "Enumerator"
-                        If Not IsTableExists(lObj_DBCommand, lstr_TableName) Then
+                        If Not ResourceTableExistsSQL(lObj_DBCommand, lstr_TableName) Then
 
                             ' tblAllAccounts caps Account Name at 255 characters, while
                             ' tblDCAllAccounts below uses nvarchar(max) for the same column.
@@ -441,7 +441,7 @@ Partial Public Class DataHandler
                         End If
                     Case "Reports"
 
-                        If Not IsTableExists(lObj_DBCommand, lstr_TableName) Then
+                        If Not ResourceTableExistsSQL(lObj_DBCommand, lstr_TableName) Then
 
                             ' [ErrorNumber] is bigint; every other column here is 255-character
                             ' text, including ServerType and OSType.
@@ -543,7 +543,7 @@ Partial Public Class DataHandler
                     ' Power Search and Manager Power Search build almost the same set. Manager
                     ' Power Search adds the unprefixed tblPowerSearchFolderSearchoption.
                     Case "Power Search"
-                        If Not IsTableExists(lObj_DBCommand, lstr_TableName) Then
+                        If Not ResourceTableExistsSQL(lObj_DBCommand, lstr_TableName) Then
 
                             'tblSharedFoldersList contains Folder Path, Folder Level, Include subFolders, Include Files  relative to report ID and report name - used in Registry Eval Report
                             lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblSharedFoldersList] ([TaskName] nvarchar(255), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Int, [Include subFolders] bit, ReportID nvarchar(50),[DomainName] nvarchar(255))", , adExecuteNoRecords)
@@ -605,7 +605,7 @@ Partial Public Class DataHandler
                     ' Manager Power Search builds the Power Search tables plus
                     ' tblPowerSearchFolderSearchoption, whose name carries no prefix.
                     Case "Manager Power Search"
-                        If Not IsTableExists(lObj_DBCommand, lstr_TableName) Then
+                        If Not ResourceTableExistsSQL(lObj_DBCommand, lstr_TableName) Then
                             'tblSharedFoldersList contains Folder Path, Folder Level, Include subFolders, Include Files  relative to report ID and report name - used in Registry Eval Report
                             lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblSharedFoldersList] ([TaskName] nvarchar(255), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Int, [Include subFolders] bit, ReportID nvarchar(50),[DomainName] nvarchar(255))", , adExecuteNoRecords)
                             'tblAccountsList contains Account Name and SID relative to report ID and report name - used in Registry Eval Report
@@ -662,7 +662,7 @@ Partial Public Class DataHandler
                     ' tblManagerReports and tblManagerError are the two created without the
                     ' prefix.
                     Case "Permission Manager"
-                        If Not IsTableExists(lObj_DBCommand, lstr_TableName) Then
+                        If Not ResourceTableExistsSQL(lObj_DBCommand, lstr_TableName) Then
 
                             'tblGrantSharedFoldersList contains Folder Path, Folder Level, Include subFolders relative to report ID and report name
                             lObj_DBCommand.execute("Create Table [" & lstr_TableName & "tblGrantSharedFoldersList] ([TaskName] nvarchar(255), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Int, [Include subFolders] bit, ReportID nvarchar(50),[DomainName] nvarchar(255))", , adExecuteNoRecords)
@@ -775,7 +775,7 @@ Partial Public Class DataHandler
 
                     ' ViewReport holds a single table, and every column in it is declared as text.
                     Case "ViewReport"
-                        If Not IsTableExists(lObj_DBCommand, lstr_TableName) Then
+                        If Not ResourceTableExistsSQL(lObj_DBCommand, lstr_TableName) Then
 
                             'Column Names of tblViewReport table
                             lObj_DBCommand.execute("Create Table [" & lstr_TableName & "tblViewReport] ([TaskName] Text(255), [Account Name] Text(255), [Date] Text(50), [Share Path] Text(255),[Permissions] Text(255),[AccessType] Text(255),[ApplyOnTo] Text(255), [Action Performed] Text(255), [Task Status] Text(255))", , adExecuteNoRecords)

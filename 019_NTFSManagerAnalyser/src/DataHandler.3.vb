@@ -36,23 +36,23 @@ Partial Public Class DataHandler
 
 		' Emptying tblServers makes the HasData check at 90 fail, so server lists are collected
 		' again for each domain this run needs.
-		objGlob.Zap("tblServers", DbName("ServerList"), "")
-		objGlob.Zap("tblDomains", DbName("ServerList"), "")
+		mGlob.Zap("tblServers", DbName("ServerList"), "")
+		mGlob.Zap("tblDomains", DbName("ServerList"), "")
 
 		If objConnect.state Then
-			objConnect.execute("Delete from [tblSchedules] where [Option] = " & objGlob.Quotes("Single"))
+			objConnect.execute("Delete from [tblSchedules] where [Option] = " & mGlob.Quotes("Single"))
 			objRecordSet2 = CreateObject("ADODB.Recordset")
 			' 3 is adUseClient. The rows are read when the recordset opens, so rows inserted by
 			' the loop below are not visited again in this pass.
 			objRecordSet2.CursorLocation = 3
 			objRecordSet = CreateObject("ADODB.Recordset")
 			objRecordSet.CursorLocation = 3
-			objRecordSet2.Open("Select * from tblSchedules where [Option] = " & objGlob.Quotes("All"), objConnect, 0, 1)
+			objRecordSet2.Open("Select * from tblSchedules where [Option] = " & mGlob.Quotes("All"), objConnect, 0, 1)
 			If objRecordSet2.state Then
 				If Not objRecordSet2.eof Then
 					' The domain list is generated only when at least one "All" row exists and
 					' tblDomains is empty.
-					If Not objGlob.HasData("Select * from tblDomains", DbName("DomainList")) Then GenerateDataFiles(True)
+					If Not mGlob.HasData("Select * from tblDomains", DbName("DomainList")) Then GenerateDataFiles(True)
 				End If
 				Do While Not objRecordSet2.eof
 					Dim strDName As String = Nothing, strSName As String = Nothing, strLevel As String = Nothing, strTaskName As String = Nothing
@@ -63,13 +63,13 @@ Partial Public Class DataHandler
 					objRecordSet.Open("Select * from tblDomains", objConnect2, 0, 1)
 					If objRecordSet.state Then
 						Do While Not objRecordSet.eof
-							objConnect.execute("Insert into tblSchedules ([TaskName],[Src Name],[RLevel],[Option]) Values (" & objGlob.Quotes(strTaskName) & "," & objGlob.Quotes(strDName) & "," & objGlob.Quotes(objRecordSet.fields("Domain Name").value) & "," & objGlob.Quotes("Selected") & ")")
+							objConnect.execute("Insert into tblSchedules ([TaskName],[Src Name],[RLevel],[Option]) Values (" & mGlob.Quotes(strTaskName) & "," & mGlob.Quotes(strDName) & "," & mGlob.Quotes(objRecordSet.fields("Domain Name").value) & "," & mGlob.Quotes("Selected") & ")")
 							objRecordSet.movenext()
 						Loop
 						objRecordSet.Close()
 					End If
 					' The "All" row is removed only after its per-domain rows exist.
-					objConnect.execute("Delete from tblSchedules where [TaskName] = " & objGlob.Quotes(strTaskName) & " And [Src Name] = " & objGlob.Quotes(strDName) & " And [Option] = " & objGlob.Quotes("All"))
+					objConnect.execute("Delete from tblSchedules where [TaskName] = " & mGlob.Quotes(strTaskName) & " And [Src Name] = " & mGlob.Quotes(strDName) & " And [Option] = " & mGlob.Quotes("All"))
 					objRecordSet2.movenext()
 				Loop
 				objRecordSet2.Close()
@@ -77,45 +77,45 @@ Partial Public Class DataHandler
 			End If
 			' This pass also reads the per-domain rows added above, whose RLevel holds a domain
 			' name and whose STab is empty.
-			objRecordSet2.Open("Select * from tblSchedules where [Option] <> " & objGlob.Quotes("All"), objConnect, 0, 1)
+			objRecordSet2.Open("Select * from tblSchedules where [Option] <> " & mGlob.Quotes("All"), objConnect, 0, 1)
 			If objRecordSet2.state Then
 				Do While Not objRecordSet2.eof
 					Dim strDName As String = Nothing, strSName As String = Nothing, strLevel As String = Nothing, strTaskName As String = Nothing, strTab As String = Nothing
 					strDName = objRecordSet2.Fields("Src Name").Value
 					strTaskName = objRecordSet2.Fields("TaskName").Value
-					strTab = objGlob.Nvl(objRecordSet2.Fields("STab").Value, "")
-					If objGlob.ISEmpty(strTab) Then
+					strTab = mGlob.Nvl(objRecordSet2.Fields("STab").Value, "")
+					If mGlob.ISEmpty(strTab) Then
 						strLevel = objRecordSet2.Fields("RLevel").Value
 					End If
-					If Not objGlob.ISEmpty(strTab) Then
+					If Not mGlob.ISEmpty(strTab) Then
 						' A row with STab set has its Src Name and STab values swapped.
-						objConnect.execute("Update tblSchedules Set [Src Name] = " & objGlob.Quotes(strTab) & ", [STab] = " & objGlob.Quotes(strDName) & " Where [TaskName] = " & objGlob.Quotes(strTaskName) & " And [Src Name] = " & objGlob.Quotes(strDName) & "And [STab] = " & objGlob.Quotes(strTab), , 128S)
+						objConnect.execute("Update tblSchedules Set [Src Name] = " & mGlob.Quotes(strTab) & ", [STab] = " & mGlob.Quotes(strDName) & " Where [TaskName] = " & mGlob.Quotes(strTaskName) & " And [Src Name] = " & mGlob.Quotes(strDName) & "And [STab] = " & mGlob.Quotes(strTab), , 128S)
 					Else
 						Dim objRptMod As Reports
 						Dim CheckDomainRpt As Boolean = False
 						objRptMod = New Reports
 						CheckDomainRpt = objRptMod.IsOnlyDomainReport(strDName)
 						If CheckDomainRpt = True Then
-							objConnect.execute("Update tblSchedules Set [Src Name] = " & objGlob.Quotes(strLevel) & ", [STab] = " & objGlob.Quotes(strDName) & " Where [TaskName] = " & objGlob.Quotes(strTaskName) & " And [Src Name] = " & objGlob.Quotes(strDName) & " And [RLevel] = " & objGlob.Quotes(strLevel), , 128S)
+							objConnect.execute("Update tblSchedules Set [Src Name] = " & mGlob.Quotes(strLevel) & ", [STab] = " & mGlob.Quotes(strDName) & " Where [TaskName] = " & mGlob.Quotes(strTaskName) & " And [Src Name] = " & mGlob.Quotes(strDName) & " And [RLevel] = " & mGlob.Quotes(strLevel), , 128S)
 						Else
-							If Not objGlob.HasData("Select * from tblServers where [Domain name]=" & objGlob.Quotes(strLevel), DbName("ServerList")) Then GenerateServerFiles(strLevel)
+							If Not mGlob.HasData("Select * from tblServers where [Domain name]=" & mGlob.Quotes(strLevel), DbName("ServerList")) Then GenerateServerFiles(strLevel)
 							objConnect1 = CreateObject("ADODB.Connection")
 							objConnect1.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source = " & DbName("ServerList"))
 							If objConnect1.state Then
 								objRecordSet1 = CreateObject("ADODB.Recordset")
-								objRecordSet1.Open("Select * from tblServers where [Domain Name]= " & objGlob.Quotes(strLevel), objConnect1, 0, 1)
+								objRecordSet1.Open("Select * from tblServers where [Domain Name]= " & mGlob.Quotes(strLevel), objConnect1, 0, 1)
 								If objRecordSet1.state Then
 									Do While Not objRecordSet1.eof
 										' Example: task T, Src Name X, domain corp, host h1 gives
 										' the row (T, "Dcorp\h1", "Reports", X, "Selected").
-										objConnect.execute("Insert into tblSchedules ([TaskName],[Src Name],[RLevel],[STab],[Option]) Values (" & objGlob.Quotes(strTaskName) & "," & objGlob.Quotes("D" & objRecordSet1.fields("Domain Name").value & "\" & objRecordSet1.fields("Host Name").value) & "," & objGlob.Quotes("Reports") & "," & objGlob.Quotes(strDName) & "," & objGlob.Quotes("Selected") & ")")
+										objConnect.execute("Insert into tblSchedules ([TaskName],[Src Name],[RLevel],[STab],[Option]) Values (" & mGlob.Quotes(strTaskName) & "," & mGlob.Quotes("D" & objRecordSet1.fields("Domain Name").value & "\" & objRecordSet1.fields("Host Name").value) & "," & mGlob.Quotes("Reports") & "," & mGlob.Quotes(strDName) & "," & mGlob.Quotes("Selected") & ")")
 										objRecordSet1.movenext()
 									Loop
 									objRecordSet1.Close()
 								End If
 								' The domain-level row is deleted only when the server list
 								' connection opened.
-								objConnect.execute("Delete from tblSchedules where [TaskName] = " & objGlob.Quotes(strTaskName) & " And [Src Name] = " & objGlob.Quotes(strDName) & " And [RLevel] = " & objGlob.Quotes(strLevel))
+								objConnect.execute("Delete from tblSchedules where [TaskName] = " & mGlob.Quotes(strTaskName) & " And [Src Name] = " & mGlob.Quotes(strDName) & " And [RLevel] = " & mGlob.Quotes(strLevel))
 								objConnect1.Close()
 							End If
 						End If
@@ -124,8 +124,8 @@ Partial Public Class DataHandler
 				Loop
 				objRecordSet2.Close()
 			End If
-			objConnect.execute("Update tblSchedules set [Option] = " & objGlob.Quotes("Selected") & " where [Option] is not null", , 128S)
-			objConnect.execute("Update tblSchedules Set [Rlevel] = " & objGlob.Quotes("Reports") & " Where [Option] is not null", , 128S)
+			objConnect.execute("Update tblSchedules set [Option] = " & mGlob.Quotes("Selected") & " where [Option] is not null", , 128S)
+			objConnect.execute("Update tblSchedules Set [Rlevel] = " & mGlob.Quotes("Reports") & " Where [Option] is not null", , 128S)
 			' The "D" prefix goes only on rows with no Option whose RLevel is not "Domains".
 			objConnect.execute("Update tblSchedules Set [Src Name] = 'D' & [Src Name] Where [Option] is null and [RLevel] <> 'Domains'", , 128S)
 			objConnect.Close()

@@ -128,25 +128,25 @@ Partial Public Class DataHandler
 
         Dim strMainDB As String = String.Empty
         If bClearDomains Then
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.eBackEndDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
-                dBase.Zap("tblDomains", DbName("DomainList"), "")
-                dBase.Zap("tblServers", DbName("DomainList"), "")
+                mGlob.Zap("tblDomains", DbName("DomainList"), "")
+                mGlob.Zap("tblServers", DbName("DomainList"), "")
             Else
                 ' The prefix becomes part of the table name, giving [MAIN_DBtblDomains]; for
                 ' Access it stays empty, giving [tblDomains].
                 strMainDB = "MAIN_DB"
-                dBase.ZapSQLTable("[" & strMainDB & "tblDomains]", SingleSQLDbName("DomainList"), "")
-                dBase.ZapSQLTable("[" & strMainDB & "tblServers]", SingleSQLDbName("DomainList"), "")
+                mGlob.ZapSQLTable("[" & strMainDB & "tblDomains]", SingleSQLDbName("DomainList"), "")
+                mGlob.ZapSQLTable("[" & strMainDB & "tblServers]", SingleSQLDbName("DomainList"), "")
             End If
         End If
 
         ' The domain list is rebuilt only when no domain rows are stored, so passing bClearDomains
         ' forces a rebuild.
-        If Not dBase.HasData("Select * from [" & strMainDB & "tblDomains]", IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.eBackEndDatabase.MSAccess, DbName("DomainList"), SQLDbName("DomainList"))) Then
+        If Not mGlob.HasData("Select * from [" & strMainDB & "tblDomains]", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, DbName("DomainList"), SQLDbName("DomainList"))) Then
             varARKInfo = CreateObject("NTFSSecSuiteSupport.ARKInfo")
             varARKInfo.ErrorLogFileName = mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.eBackEndDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 varARKInfo.IsMDB = True
             Else
                 varARKInfo.IsMDB = False
@@ -163,7 +163,7 @@ Partial Public Class DataHandler
 
             ' The connection and recordset are opened only for SQL Server storage, and are closed
             ' once GetDomainList has used them.
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.eBackEndDatabase.MSSQLSERVER Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 CloseRecordsetEx(lrsObj)
                 CloseDBConnectionEx(lConObj)
             End If

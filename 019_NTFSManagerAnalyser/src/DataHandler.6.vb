@@ -17,7 +17,7 @@ Partial Public Class DataHandler
     Private Sub EnsureDefaultSettings(ByRef oConn As Object)
         Dim oRS As Object = Nothing
 
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DataBase_Type.Access Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             oRS = CreateObject("ADODB.Recordset")
             oRS.Open("Select * from [tblTipSetting]", oConn, adOpenForwardOnly, adLockOptimistic)
         Else
@@ -31,7 +31,7 @@ Partial Public Class DataHandler
         End If
         oRS.Close()
 
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DataBase_Type.Access Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             oRS.Open("Select * from [tblCustomPropertySettings]", oConn, adOpenForwardOnly, adLockOptimistic)
         Else
             NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(oConn, oRS, "Select * from tblCustomPropertySettings")

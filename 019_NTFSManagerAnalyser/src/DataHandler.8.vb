@@ -147,7 +147,7 @@ ErrHandler:
             ' Column 0 is skipped and row 0 holds the headers. Columns with an empty header get no
             ' field, and every field is TEXT(255).
             For lintRec = 1 To GFrm.grd1.Cols - 1
-                If Not GObj_Common.ISEmpty(Trim(GFrm.grd1.get_TextMatrix(0, lintRec))) = True Then
+                If Not mGlob.ISEmpty(Trim(GFrm.grd1.get_TextMatrix(0, lintRec))) = True Then
                     lStr_Query = lStr_Query & "[" & Replace(GFrm.grd1.get_TextMatrix(0, lintRec), "]", "") & "]"
                     lStr_Query = lStr_Query & " TEXT(255), "
                 End If
@@ -281,7 +281,7 @@ ErrHandler:
         lstrReportName = Replace(lstrReportName, "\", "_")
         lstrReportName = Replace(lstrReportName, "&", "&amp;")
         PrintLine(shttextfileid, "<?xml version='1.0'?>")
-        PrintLine(shttextfileid, "<ARKWE Version=" & GObj_Common.Quotes("2.4") & " ReportDate=" & GObj_Common.Quotes(Now) & " ReportName=" & GObj_Common.Quotes(lstrReportName) & ">")
+        PrintLine(shttextfileid, "<ARKWE Version=" & mGlob.Quotes("2.4") & " ReportDate=" & mGlob.Quotes(Now) & " ReportName=" & mGlob.Quotes(lstrReportName) & ">")
         FileClose(shttextfileid)
 
         Exit Function

@@ -29,20 +29,20 @@ Partial Public Class DataHandler
 
             If Not OpenDBConnectionEx(Domainsres, SingleSQLDbName("DomainList")) Then Exit Sub
 
-            j.ZapSQLTable("[" & GroupName & "tblServers]", SingleSQLDbName("ServerList"), "")
-            j.ZapSQLTable("[" & GroupName & "tblDomains]", SingleSQLDbName("ServerList"), "")
+            mGlob.ZapSQLTable("[" & GroupName & "tblServers]", SingleSQLDbName("ServerList"), "")
+            mGlob.ZapSQLTable("[" & GroupName & "tblDomains]", SingleSQLDbName("ServerList"), "")
 
             If rsSchedules.State Then
 
                 ' Single rows are deleted first, so only All and Selected rows go into the
                 ' rebuild.
-                rsSchedules.Execute("Delete from [" & GroupName & "tblSchedules] where [Option] = " & j.Quotes("Single"))
+                rsSchedules.Execute("Delete from [" & GroupName & "tblSchedules] where [Option] = " & mGlob.Quotes("Single"))
 
 
                 Domainsrec = CreateObject("ADODB.Recordset")
                 ' A CursorLocation of 3 is adUseClient.
                 Domainsrec.CursorLocation = 3
-                OpenRecordsetExWithLocation(rsSchedules, Serversrec, "Select * from [" & GroupName & "tblSchedules] where [Option] = " & j.Quotes("All"), mGlob.CursorLocationEnum.adUseClient)
+                OpenRecordsetExWithLocation(rsSchedules, Serversrec, "Select * from [" & GroupName & "tblSchedules] where [Option] = " & mGlob.Quotes("All"), mGlob.CursorLocationEnum.adUseClient)
                 If Serversrec.State Then
                     If Not Serversrec.EOF Then
                         Dim ArchiveQry, ArchiveDB As String
@@ -50,7 +50,7 @@ Partial Public Class DataHandler
                         ArchiveDB = IIf(ADConnectionManager.BackEndDatabase = 0, DbName("DomainList"), SingleSQLDbName("DomainList"))
                         ' If the group's domain table has no rows, SavingLocalComputer(True) runs
                         ' before any All row is expanded.
-                        If Not j.HasData(ArchiveQry, ArchiveDB) Then
+                        If Not mGlob.HasData(ArchiveQry, ArchiveDB) Then
                             SavingLocalComputer(True)
                         End If
                     End If
@@ -65,14 +65,14 @@ Partial Public Class DataHandler
                             While Not Domainsrec.EOF
                                 ' Each domain gets its own Selected row, with the domain name in
                                 ' RLevel. The second pass expands that row per server.
-                                rsSchedules.Execute("Insert into [" & GroupName & "tblSchedules] ([TaskName],[Src Name],[RLevel],[Option]) Values (" & j.Quotes(TaskName) & "," & j.Quotes(SourceName) & "," & j.Quotes(Domainsrec.Fields("Domain Name").Value) & "," & j.Quotes("Selected") & ")")
+                                rsSchedules.Execute("Insert into [" & GroupName & "tblSchedules] ([TaskName],[Src Name],[RLevel],[Option]) Values (" & mGlob.Quotes(TaskName) & "," & mGlob.Quotes(SourceName) & "," & mGlob.Quotes(Domainsrec.Fields("Domain Name").Value) & "," & mGlob.Quotes("Selected") & ")")
                                 Domainsrec.MoveNext()
                             End While
 
                             Domainsrec.Close()
                         End If
                         ' The All row is removed only after all of its per-domain rows exist.
-                        rsSchedules.Execute("Delete from [" & GroupName & "tblSchedules] where [TaskName] = " & j.Quotes(TaskName) & " And [Src Name] = " & j.Quotes(SourceName) & " And [Option] = " & j.Quotes("All"))
+                        rsSchedules.Execute("Delete from [" & GroupName & "tblSchedules] where [TaskName] = " & mGlob.Quotes(TaskName) & " And [Src Name] = " & mGlob.Quotes(SourceName) & " And [Option] = " & mGlob.Quotes("All"))
                         Serversrec.MoveNext()
                     End While
                     Serversrec.Close()
@@ -81,7 +81,7 @@ Partial Public Class DataHandler
 
                 ' Rows with a null Option fail the SQL <> comparison, so they are left out here
                 ' and only get the final prefix update.
-                OpenRecordsetExWithLocation(rsSchedules, Serversrec, "Select * from [" & GroupName & "tblSchedules] where [Option] <> " & j.Quotes("All"), mGlob.CursorLocationEnum.adUseClient)
+                OpenRecordsetExWithLocation(rsSchedules, Serversrec, "Select * from [" & GroupName & "tblSchedules] where [Option] <> " & mGlob.Quotes("All"), mGlob.CursorLocationEnum.adUseClient)
                 If Serversrec.State Then
                     While Not Serversrec.EOF
                         strRlevel = Nothing
@@ -89,14 +89,14 @@ Partial Public Class DataHandler
                         SourceName = CStr(Serversrec.Fields("Src Name").Value)
                         TaskName = CStr(Serversrec.Fields("TaskName").Value)
 
-                        SName = CStr(j.Nvl(Serversrec.Fields("STab").Value, ""))
-                        If j.ISEmpty(SName) Then
+                        SName = CStr(mGlob.Nvl(Serversrec.Fields("STab").Value, ""))
+                        If mGlob.ISEmpty(SName) Then
                             strRlevel = CStr(Serversrec.Fields("RLevel").Value)
                         End If
-                        If Not j.ISEmpty(SName) Then
+                        If Not mGlob.ISEmpty(SName) Then
                             ' If STab is already filled, Src Name and STab are swapped instead of
                             ' expanded.
-                            rsSchedules.Execute("Update [" & GroupName & "tblSchedules] Set [Src Name] = " & j.Quotes(SName) & ", [STab] = " & j.Quotes(SourceName) & " Where [TaskName] = " & j.Quotes(TaskName) & " And [Src Name] = " & j.Quotes(SourceName) & "And [STab] = " & j.Quotes(SName), , 128S)
+                            rsSchedules.Execute("Update [" & GroupName & "tblSchedules] Set [Src Name] = " & mGlob.Quotes(SName) & ", [STab] = " & mGlob.Quotes(SourceName) & " Where [TaskName] = " & mGlob.Quotes(TaskName) & " And [Src Name] = " & mGlob.Quotes(SourceName) & "And [STab] = " & mGlob.Quotes(SName), , 128S)
                         Else
                             blnflg = False
                             objREPORTS = New Reports
@@ -104,28 +104,28 @@ Partial Public Class DataHandler
                             If blnflg Then
                                 ' For a domain-only report, the domain name itself becomes Src
                                 ' Name. No per-server rows are created.
-                                rsSchedules.Execute("Update [" & GroupName & "tblSchedules] Set [Src Name] = " & j.Quotes(strRlevel) & ", [STab] = " & j.Quotes(SourceName) & " Where [TaskName] = " & j.Quotes(TaskName) & " And [Src Name] = " & j.Quotes(SourceName) & " And [RLevel] = " & j.Quotes(strRlevel), , 128S)
+                                rsSchedules.Execute("Update [" & GroupName & "tblSchedules] Set [Src Name] = " & mGlob.Quotes(strRlevel) & ", [STab] = " & mGlob.Quotes(SourceName) & " Where [TaskName] = " & mGlob.Quotes(TaskName) & " And [Src Name] = " & mGlob.Quotes(SourceName) & " And [RLevel] = " & mGlob.Quotes(strRlevel), , 128S)
                             Else
                                 Dim strSQL, db As String
-                                strSQL = "Select * from [" & GroupName & "tblServers] where [Domain name]=" & j.Quotes(strRlevel)
+                                strSQL = "Select * from [" & GroupName & "tblServers] where [Domain name]=" & mGlob.Quotes(strRlevel)
                                 db = IIf(ADConnectionManager.BackEndDatabase = 0, DbName("ServerList"), SQLDbName("ServerList"))
                                 ' If no server is listed for this domain, SavingNoDomain runs
                                 ' before the server lookup.
-                                If Not j.HasData(strSQL, db) Then
+                                If Not mGlob.HasData(strSQL, db) Then
                                     SavingNoDomain(strRlevel)
                                 End If
 
                                 If Not OpenDBConnectionEx(Serversres, SingleSQLDbName("ServerList")) Then Exit Sub
 
                                 If Serversres.State Then
-                                    OpenRecordsetEx(Serversres, rsServers, "Select * from [" & GroupName & "tblServers] where [Domain Name]= " & j.Quotes(strRlevel))
+                                    OpenRecordsetEx(Serversres, rsServers, "Select * from [" & GroupName & "tblServers] where [Domain Name]= " & mGlob.Quotes(strRlevel))
                                     If rsServers.State Then
 
                                         While Not rsServers.EOF
                                             ' Src Name is "D", then the domain, a backslash and
                                             ' the host. For domain CORP and host SRV01 that gives
                                             ' "DCORP\SRV01". The report name moves to STab.
-                                            rsSchedules.Execute("Insert into [" & GroupName & "tblSchedules] ([TaskName],[Src Name],[RLevel],[STab],[Option]) Values (" & j.Quotes(TaskName) & "," & j.Quotes("D" & rsServers.Fields("Domain Name").Value & "\" & rsServers.Fields("Host Name").Value) & "," & j.Quotes("Reports") & "," & j.Quotes(SourceName) & "," & j.Quotes("Selected") & ")")
+                                            rsSchedules.Execute("Insert into [" & GroupName & "tblSchedules] ([TaskName],[Src Name],[RLevel],[STab],[Option]) Values (" & mGlob.Quotes(TaskName) & "," & mGlob.Quotes("D" & rsServers.Fields("Domain Name").Value & "\" & rsServers.Fields("Host Name").Value) & "," & mGlob.Quotes("Reports") & "," & mGlob.Quotes(SourceName) & "," & mGlob.Quotes("Selected") & ")")
                                             rsServers.MoveNext()
                                         End While
 
@@ -137,7 +137,7 @@ Partial Public Class DataHandler
                                     ' The domain-level row is deleted only after its per-server
                                     ' rows have been inserted. It is deleted even when the server
                                     ' recordset did not open.
-                                    rsSchedules.Execute("Delete from [" & GroupName & "tblSchedules] where [TaskName] = " & j.Quotes(TaskName) & " And [Src Name] = " & j.Quotes(SourceName) & " And [RLevel] = " & j.Quotes(strRlevel))
+                                    rsSchedules.Execute("Delete from [" & GroupName & "tblSchedules] where [TaskName] = " & mGlob.Quotes(TaskName) & " And [Src Name] = " & mGlob.Quotes(SourceName) & " And [RLevel] = " & mGlob.Quotes(strRlevel))
 
                                     Serversres.Close()
                                 End If
@@ -150,10 +150,10 @@ Partial Public Class DataHandler
                     Serversrec.Close()
                 End If
 
-                rsSchedules.Execute("Update [" & GroupName & "tblSchedules] set [Option] = " & j.Quotes("Selected") & " where [Option] is not null", , 128S)
+                rsSchedules.Execute("Update [" & GroupName & "tblSchedules] set [Option] = " & mGlob.Quotes("Selected") & " where [Option] is not null", , 128S)
                 ' Every row with a non-null Option has its domain name in RLevel replaced by
                 ' "Reports". The second pass must read RLevel before this step runs.
-                rsSchedules.Execute("Update [" & GroupName & "tblSchedules] Set [Rlevel] = " & j.Quotes("Reports") & " Where [Option] is not null", , 128S)
+                rsSchedules.Execute("Update [" & GroupName & "tblSchedules] Set [Rlevel] = " & mGlob.Quotes("Reports") & " Where [Option] is not null", , 128S)
                 ' Rows with a null Option get a leading "D" on Src Name, except those whose RLevel
                 ' is 'Domains'.
                 rsSchedules.Execute("Update [" & GroupName & "tblSchedules] Set [Src Name] = 'D' & [Src Name] Where [Option] is null and [RLevel] <> 'Domains'", , 128S)

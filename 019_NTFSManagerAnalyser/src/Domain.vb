@@ -110,7 +110,7 @@ Imports NTFSSecurityManagementSuiteCommon
 						' (NTFS_AUDITOR-computer name) and the timestamp prefix on every table.
 						' Disk rows join security rows on domain, on host equal to server, and on
 						' share name.
-						If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.cBackendDatabase.MSAccess Then
+						If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 							FromClause = " From tblDisk, tblDiskSecurity Where tblDisk.[Domain Name]=" & (Quotes(.GStr_Domain)) & " And tblDisk.[Domain Name] = tblDiskSecurity.[Domain Name] And [Host Name] = [Server Name] And [Share Name]= [SecShareName]"
 						Else
 							FromClause = " From [" & NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & mPobjDataHandler.Gstr_TableTimeStamp & "tblDisk]," & "[" & NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & mPobjDataHandler.Gstr_TableTimeStamp & "tblDiskSecurity] Where " & "[" & NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & mPobjDataHandler.Gstr_TableTimeStamp & "tblDisk].[Domain Name]=" & (Quotes(.GStr_Domain)) & " And " & "[" & NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & mPobjDataHandler.Gstr_TableTimeStamp & "tblDisk].[Domain Name] =" & "[" & NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & mPobjDataHandler.Gstr_TableTimeStamp & "tblDiskSecurity].[Domain Name]" & " And [Host Name] = [Server Name] And [Share Name]= [SecShareName]"
@@ -180,7 +180,7 @@ Imports NTFSSecurityManagementSuiteCommon
 						
 						' Collect purges these names. On SQL Server they carry the same timestamp
 						' prefix that FromClause uses.
-						If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.cBackendDatabase.Microsoft_SQL_Server Then
+						If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 							str_Tables(0) = "[" & mPobjDataHandler.Gstr_TableTimeStamp & "tblDisk" & "]"
 							str_Tables(1) = "[" & mPobjDataHandler.Gstr_TableTimeStamp & "tblDiskSecurity" & "]"
 							str_Tables(2) = "[" & mPobjDataHandler.Gstr_TableTimeStamp & "tblOther" & "]"
@@ -335,9 +335,9 @@ Imports NTFSSecurityManagementSuiteCommon
 				
 			Else
 				
-				If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.cBackendDatabase.MSAccess Then
+				If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 					AStr_Status = GetReportStatus(.GStr_Domain, .CollectionKey, .DbName("."), .GStr_Interactive = "Y", .GetTableResName("."), GeneratedDate)
-				ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.cBackendDatabase.Microsoft_SQL_Server Then 
+				ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then 
 					' SQL Server keeps status and errors in timestamp-prefixed tables inside the
 					' NTFS_AUDITOR-computer name database.
 					AStr_Status = GetReportStatusWithTableName(.GStr_Domain, .CollectionKey, "" & NTFS_AUDITOR & "-" & My.Computer.Name & "", .GStr_Interactive = "Y", "" & .Gstr_TableTimeStamp & "tblError", "" & .Gstr_TableTimeStamp & "tblStatus", GeneratedDate)
@@ -391,11 +391,11 @@ Imports NTFSSecurityManagementSuiteCommon
 			' collecting, so a second run replaces earlier rows instead of adding to them.
 			For BIndex = 0 To UBound(Tables)
 				
-				If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.cBackendDatabase.MSAccess Then
+				If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 					
 					Zap(Tables(BIndex), .DbName("."), "[Domain Name]=" & Quotes(.GStr_Domain))
 					
-				ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.cBackendDatabase.Microsoft_SQL_Server Then
+				ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 					
 					ZapSQLTable(Tables(BIndex), "" & NTFS_AUDITOR & "-" & My.Computer.Name & "", "[Domain Name]=" & Quotes(.GStr_Domain))
 					
@@ -403,13 +403,13 @@ Imports NTFSSecurityManagementSuiteCommon
 				
 			Next BIndex
 			
-			If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.cBackendDatabase.MSAccess Then
+			If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 				
 				' The old status row is removed first, so the status read back after
 				' GetDomainDetails can only come from this run.
 				Zap("tblStatus", .DbName("."), "Src=" & Quotes(.GStr_Domain) & " And ReportName=" & Quotes(.CollectionKey))
 				
-			ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.cBackendDatabase.Microsoft_SQL_Server Then
+			ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 				
 				ZapSQLTable("[" & .Gstr_TableTimeStamp & "tblStatus" & "]", "" & NTFS_AUDITOR & "-" & My.Computer.Name & "", "Src=" & Quotes(.GStr_Domain) & " And ReportName=" & Quotes(.CollectionKey))
 				
@@ -426,7 +426,7 @@ L0:
 			' one.
 			.ErrorLogFileName = mPobjDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
 			
-			If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.cBackendDatabase.Microsoft_SQL_Server Then
+			If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 				' "where 1=2" returns no rows but carries the table's columns, which gives the
 				' collector an empty recordset to add rows to. Any failure here exits before
 				' anything is collected.
@@ -458,14 +458,14 @@ L0:
 				.rsErrorInfo = rsErrorInfo
 				.rsEnumeration = rsEnumeration
 				
-			ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.cBackendDatabase.MSAccess Then 
+			ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then 
 				' For Access only the flag is set, and the collector opens DbName(".") itself.
 				.IsMDB = True
 			End If
 			
 			.GetDomainDetails(mPobjDataHandler.GStr_Domain, strUserName, strPassword, mPobjDataHandler.CollectionKey, mPobjDataHandler.DbName("."), AScanOption, strScanProfileName)
 			
-			If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.cBackendDatabase.Microsoft_SQL_Server Then
+			If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 				CloseRecordsetEx(rsSQLConnct)
 				CloseRecordsetEx(rsSQLConSec)
 				CloseRecordsetEx(rsShareothers)
@@ -477,9 +477,9 @@ L0:
 			
 			' The status is read again so that the caller's AStr_Status reports the outcome of
 			' this run.
-			If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.cBackendDatabase.MSAccess Then
+			If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 				AStr_Status = GetReportStatus(mPobjDataHandler.GStr_Domain, mPobjDataHandler.CollectionKey, mPobjDataHandler.DbName("."), mPobjDataHandler.GStr_Interactive = "Y", mPobjDataHandler.GetTableResName("."), GeneratedDate)
-			ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.cBackendDatabase.Microsoft_SQL_Server Then 
+			ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then 
 				AStr_Status = GetReportStatusWithTableName(mPobjDataHandler.GStr_Domain, mPobjDataHandler.CollectionKey, "" & NTFS_AUDITOR & "-" & My.Computer.Name & "", mPobjDataHandler.GStr_Interactive = "Y", "" & mPobjDataHandler.Gstr_TableTimeStamp & "tblError", "" & mPobjDataHandler.Gstr_TableTimeStamp & "tblStatus", GeneratedDate)
 			End If
 			

@@ -103,7 +103,7 @@ Partial Public Class Reports
                                 If Trim$(serverList(memberIndex)) <> "" Then
                                     ' An Access back end takes DbName, and any other back end
                                     ' takes SingleSQLDbName.
-                                    AddMember(serverList(memberIndex), groupReportName, IIf(ADConnectionManager.BackEndDatabase = pDataBase.AccessDB, .DbName("."), .SingleSQLDbName(".")), Nothing, Nothing)
+                                    AddMember(serverList(memberIndex), groupReportName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), Nothing, Nothing)
                                 End If
                             Next memberIndex
                         End If
@@ -136,7 +136,7 @@ Partial Public Class Reports
                             groupReportName = reportId & "-" & groups(groupIndex)
                             For memberIndex = 0 To UBound(domainList)
                                 If Trim$(domainList(memberIndex)) <> "" Then
-                                    AddMember(domainList(memberIndex), groupReportName, IIf(ADConnectionManager.BackEndDatabase = pDataBase.AccessDB, .DbName("."), .SingleSQLDbName(".")), Nothing, Nothing)
+                                    AddMember(domainList(memberIndex), groupReportName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), Nothing, Nothing)
                                 End If
                             Next memberIndex
                         End If

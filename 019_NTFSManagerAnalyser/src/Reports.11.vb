@@ -38,14 +38,14 @@ Partial Public Class Reports
         statusText = String.Empty
         Try
 
-            If ADConnectionManager.BackEndDatabase = enmDatabase.DATABASE_ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 conn = CreateObject("ADODB.Connection")
                 conn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & dbPath)
                 statusName = reportTitle
                 conn.Execute("insert into tblstatus ([Src], [ReportName], [ReportStatus],[ReportDate]) values('" & Replace(CStr(source), "'", "''") & "','" & Replace(statusName, "'", "''") & "','D','" & Replace(reportDate, "'", "''") & "')", , 128S)
                 conn.Close()
                 conn = Nothing
-            ElseIf ADConnectionManager.BackEndDatabase = enmDatabase.DATABASE_SQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If OpenDBConnectionEx(conn, CStr(dbPath)) Then
                     statusName = reportTitle
                     ' SQL back end: the table name carries the Gstr_TableTimeStamp prefix, while
@@ -60,9 +60,9 @@ Partial Public Class Reports
         Finally
             ' For SQL the connection is closed here as well, so it is released even when the
             ' insert throws.
-            If ADConnectionManager.BackEndDatabase = enmDatabase.DATABASE_ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 conn = Nothing
-            ElseIf ADConnectionManager.BackEndDatabase = enmDatabase.DATABASE_SQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 CloseDBConnectionEx(conn)
             End If
         End Try
@@ -258,7 +258,7 @@ Partial Public Class Reports
 
         Try
 
-            If ADConnectionManager.BackEndDatabase = enmDatabase.DATABASE_SQL Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If Not (IsNothing(varServers)) And IsArray(varServers) Then
                     For serverIndex = 0 To UBound(varServers)
                         If Trim(varServers(serverIndex)) <> "" Then
@@ -292,7 +292,7 @@ Partial Public Class Reports
         Dim criteria As String
 
         Try
-            If ADConnectionManager.BackEndDatabase = enmDatabase.DATABASE_SQL Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If Not (IsNothing(varServers)) And IsArray(varServers) Then
                     For serverIndex = 0 To UBound(varServers)
                         If Trim(varServers(serverIndex)) <> "" Then
@@ -321,7 +321,7 @@ Partial Public Class Reports
         Dim criteria As String
 
         Try
-            If ADConnectionManager.BackEndDatabase = enmDatabase.DATABASE_SQL Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If Not (IsNothing(varServers)) And IsArray(varServers) Then
                     For serverIndex = 0 To UBound(varServers)
                         If Trim(varServers(serverIndex)) <> "" Then
@@ -348,7 +348,7 @@ Partial Public Class Reports
         Dim criteria As String
 
         Try
-            If ADConnectionManager.BackEndDatabase = enmDatabase.DATABASE_SQL Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If Not (IsNothing(varServers)) And IsArray(varServers) Then
                     For serverIndex = 0 To UBound(varServers)
                         If Trim(varServers(serverIndex)) <> "" Then

@@ -48,7 +48,7 @@ Partial Public Class Reports
             .GGrid.ColumnCount = 0
             TableNameFolderDef = .DbName("Enumerator")
             If IsBackend Then
-                If ADConnectionManager.BackEndDatabase = DatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If Not IsNothing(FolderNames) And IsArray(FolderNames) Then
                         ' The loop counters are Short, so an array bound above 32767 overflows and
                         ' ends in ErrHand.
@@ -58,8 +58,8 @@ Partial Public Class Reports
                                 ' this report name are deleted. This repeats for every non-blank
                                 ' folder, with the same result after the first pass.
                                 For j = 0 To UBound(Tables)
-                                    CommonFunctions.Zap(Tables(j), .DbName("."), "")
-                                    CommonFunctions.Zap("tblStatus", .DbName("."), "ReportName = " & CommonFunctions.Quotes(StrReportName))
+                                    mGlob.Zap(Tables(j), .DbName("."), "")
+                                    mGlob.Zap("tblStatus", .DbName("."), "ReportName = " & mGlob.Quotes(StrReportName))
                                 Next j
                             End If
                         Next i
@@ -69,8 +69,8 @@ Partial Public Class Reports
                         For i = 0 To UBound(FolderNames)
                             If Trim(FolderNames(i)) <> "" Then
                                 For j = 0 To UBound(Tables)
-                                    CommonFunctions.ZapSQLTable(Tables(j), NTFS_AUDITOR & "-" & My.Computer.Name, "")
-                                    CommonFunctions.ZapSQLTable("[ManagerPowerSearchtblStatus]", NTFS_AUDITOR & "-" & My.Computer.Name, "ReportName = " & CommonFunctions.Quotes(StrReportName))
+                                    mGlob.ZapSQLTable(Tables(j), NTFS_AUDITOR & "-" & My.Computer.Name, "")
+                                    mGlob.ZapSQLTable("[ManagerPowerSearchtblStatus]", NTFS_AUDITOR & "-" & My.Computer.Name, "ReportName = " & mGlob.Quotes(StrReportName))
                                 Next j
                             End If
                         Next i
@@ -160,13 +160,13 @@ Partial Public Class Reports
                 ' table, so Tables must hold at least two names.
                 TableNames = CType(VB6.CopyArray(Tables), String())
                 If Not Me.IsSearchReport And StrReportName <> "Report214" And StrReportName <> "Report224" And StrReportName <> "Report215" And StrReportName <> "Report225" And StrReportName <> "Report255" Then
-                    If ADConnectionManager.BackEndDatabase = DatabaseType.MSSQLServer Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         ' "Where 1=2" returns no rows, so only the table structure and an open
                         ' connection come back. If this fails the method leaves before reporting
                         ' or writing status.
                         If Not GetSQLRecordSet(PermissionManagerDBCon, RsPermTable, NTFS_AUDITOR & "-" & My.Computer.Name, "Select * from " & TableNames(0) & " Where 1=2") Then Exit Sub
                         If Not GetSQLRecordSet(PermissionManagerDBCon, RsCommonTable, NTFS_AUDITOR & "-" & My.Computer.Name, "Select * from " & TableNames(1) & " Where 1=2") Then Exit Sub
-                    ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.MSAccess Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     End If
                 End If
 
@@ -256,7 +256,7 @@ Partial Public Class Reports
                         BuiltinReports.GetShareFilePermissions(SelectedFolders, SharedRowFlagArray, InheritanceValueArray, TableNames(0), TableNames(1), ReviewFlag, FSFolderArray)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = DatabaseType.MSSQLServer Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ' This condition is wider than the one that opened the recordsets. It also
                     ' covers Report255 and search reports, where RsPermTable, RsCommonTable and
                     ' PermissionManagerDBCon are still Nothing.

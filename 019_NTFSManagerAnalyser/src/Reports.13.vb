@@ -208,8 +208,8 @@ ErrorHandler:
                             For Each SSFolder As ShareFolderWrapper In AuditReportInfoSelection.ShareWrapper
                                 If Trim(SSFolder.ShareName) <> "" Then
                                     For intLoop = 0 To UBound(Tables)
-                                        GCommon.Zap(Tables(intLoop), .DbName("."), "")
-                                        GCommon.Zap("tblStatus", .DbName("."), "ReportName = " & GCommon.Quotes(strReportID))
+                                        mGlob.Zap(Tables(intLoop), .DbName("."), "")
+                                        mGlob.Zap("tblStatus", .DbName("."), "ReportName = " & mGlob.Quotes(strReportID))
                                     Next
                                 End If
                             Next
@@ -221,8 +221,8 @@ ErrorHandler:
                             For Each SSFolder As ShareFolderWrapper In AuditReportInfoSelection.ShareWrapper
                                 If Trim(SSFolder.ShareName) <> "" Then
                                     For intLoop = 0 To UBound(Tables)
-                                        GCommon.ZapSQLTable(Tables(intLoop), NTFS_AUDITOR & "-" & My.Computer.Name, "")
-                                        GCommon.ZapSQLTable("[ManagerPowerSearchtblStatus]", NTFS_AUDITOR & "-" & My.Computer.Name, "ReportName = " & GCommon.Quotes(strReportID))
+                                        mGlob.ZapSQLTable(Tables(intLoop), NTFS_AUDITOR & "-" & My.Computer.Name, "")
+                                        mGlob.ZapSQLTable("[ManagerPowerSearchtblStatus]", NTFS_AUDITOR & "-" & My.Computer.Name, "ReportName = " & mGlob.Quotes(strReportID))
                                     Next
                                 End If
                             Next
@@ -371,17 +371,17 @@ ErrorHandler:
     ''' Builds a "Not like" condition that excludes rows whose column contains the path anywhere. An
     ''' empty path, or an error, returns Nothing. For search reports the column is always
     ''' [Permissions] and strParamName is ignored. For example, path "Share1" with the default
-    ''' column gives ([Permissions] Not like %Share1%), with the pattern wrapped by GCommon.Quotes.
+    ''' column gives ([Permissions] Not like %Share1%), with the pattern wrapped by mGlob.Quotes.
     ''' </summary>
     Private Function GetUNCFolderPathNameSQLExclusionCondition(ByVal strPathName As String, Optional ByVal strParamName As String = "[Permissions]") As String
         On Error GoTo ErrorHandler
         Dim strTempSQL As String = Nothing
 
-        If Not GCommon.ISEmpty(strPathName) Then
+        If Not mGlob.ISEmpty(strPathName) Then
             If IsSearchReport = False Then
-                strTempSQL = "(" & strParamName & " Not like " & GCommon.Quotes("%" + strPathName & "%") & ")"
+                strTempSQL = "(" & strParamName & " Not like " & mGlob.Quotes("%" + strPathName & "%") & ")"
             Else
-                strTempSQL = "([Permissions] Not like " & GCommon.Quotes("%" + strPathName & "%") & ")"
+                strTempSQL = "([Permissions] Not like " & mGlob.Quotes("%" + strPathName & "%") & ")"
             End If
         End If
 

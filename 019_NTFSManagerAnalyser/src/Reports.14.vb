@@ -22,19 +22,19 @@ Partial Public Class Reports
         suffixValue = String.Empty
 
         If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
-            If jet.OpenConnection(Gobj_Connection, databasePath) Then
+            If mGlob.OpenConnection(Gobj_Connection, databasePath) Then
 
                 ' Both keys use the same table: search reports match on TaskName, other reports on
                 ' ReportID.
                 If IsSearchReport Then
                     Gstr_Filter = "SELECT * FROM " & "[tblFolderLevelsBR]" & " WHERE [Folder Path] = " & _
-                                    jet.Quotes(folderPath) & " AND [TaskName] = " & jet.Quotes(reportId)
+                                    mGlob.Quotes(folderPath) & " AND [TaskName] = " & mGlob.Quotes(reportId)
                 Else
                     Gstr_Filter = "SELECT * FROM " & "[tblFolderLevelsBR]" & " WHERE [Folder Path] = " & _
-                                    jet.Quotes(folderPath) & " AND [ReportID] = " & jet.Quotes(reportId)
+                                    mGlob.Quotes(folderPath) & " AND [ReportID] = " & mGlob.Quotes(reportId)
                 End If
 
-                If jet.OpenRecordSet(Gobj_Recordset, Gstr_Filter, Gobj_Connection, jet.OpenTypeEnum.adOpenForwardOnly, jet.LockTypeEnum.adLockReadOnly, jet.CursorLocationEnum.adUseServer) Then
+                If mGlob.OpenRecordSet(Gobj_Recordset, Gstr_Filter, Gobj_Connection, jet.OpenTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseServer) Then
                     ' Only the first matching row is read; duplicate rows are ignored.
                     If Not Gobj_Recordset.EOF Then
                         ' A Null field or a Sub-Folder Levels value outside the Short range raises
@@ -47,9 +47,9 @@ Partial Public Class Reports
                         subFolderLevels = Gobj_Recordset("Sub-Folder Levels").Value
                         suffixValue = Gobj_Recordset("Suffix Value").Value
                     End If
-                    jet.CloseRecordset(Gobj_Recordset, True)
+                    mGlob.CloseRecordset(Gobj_Recordset, True)
                 End If
-                jet.CloseConnection(Gobj_Connection)
+                mGlob.CloseConnection(Gobj_Connection)
             End If
         ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
             If OpenDBConnectionEx(Gobj_Connection, databasePath) Then
@@ -57,10 +57,10 @@ Partial Public Class Reports
                     ' The server table name is the table prefix, task name and timestamp followed
                     ' by tblFolderLevelsBR, all inside one pair of brackets.
                     Gstr_Filter = "SELECT * FROM " & "[" & ADConnectionManager.GetSQLTablesName() & yqOS1.Gstr_TableTaskName & yqOS1.Gstr_TableTimeStamp & "tblFolderLevelsBR]" & "  WHERE [Folder Path] = " & _
-                        jet.Quotes(folderPath) & " AND [TaskName] = " & jet.Quotes(reportId)
+                        mGlob.Quotes(folderPath) & " AND [TaskName] = " & mGlob.Quotes(reportId)
                 Else
                     Gstr_Filter = "SELECT * FROM " & "[" & ADConnectionManager.GetSQLTablesName() & yqOS1.Gstr_TableTaskName & yqOS1.Gstr_TableTimeStamp & "tblFolderLevelsBR]" & "  WHERE [Folder Path] = " & _
-                        jet.Quotes(folderPath) & " AND [ReportID] = " & jet.Quotes(reportId)
+                        mGlob.Quotes(folderPath) & " AND [ReportID] = " & mGlob.Quotes(reportId)
                 End If
 
                 If OpenRecordsetEx(Gobj_Connection, Gobj_Recordset, Gstr_Filter) Then

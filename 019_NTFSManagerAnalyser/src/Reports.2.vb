@@ -286,7 +286,7 @@ Partial Public Class Reports
                     Case "Report16"
                         ' Access and SQL Server need different syntax to join domain and server
                         ' names: Access uses iif with &, and SQL Server uses CASE with +.
-                        If ADConnectionManager.BackEndDatabase = DataBase.MsAccess Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             Str = "iif([DomainName] =' ', [ServerName] , [DomainName] & '\' & [ServerName]), [ShareName],[Path], [MaximumUses], [Comment]"
                         Else
                             ' Only this SQL Server form names the computed column [Domain/Server].
@@ -294,7 +294,7 @@ Partial Public Class Reports
                         End If
 
                     Case "Report17"
-                        If ADConnectionManager.BackEndDatabase = DataBase.MsAccess Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             ' Qualifying DomainName and ServerName with tblShare ties them to the
                             ' share table; the other columns stay unqualified.
                             Str = "iif(tblShare.[DomainName] =' ', tblShare.[ServerName] , tblShare.[DomainName] & '\' & tblShare.[ServerName]), [ShareName],[Path], [UserName], [Security], [MaximumUses], [Comment]"

@@ -50,12 +50,12 @@ Partial Public Class Reports
                                     If varServersff.StartsWith("\\") Then
                                         varServersff = varServersff.Replace("\\", "").Trim
                                     End If
-                                    DomainFilter = "DomainName = ' ' And ServerName = " & Zapper.Quotes(Replace(varServersff, "\", "")) & FilterData(strReportID)
-                                    Zapper.Zap(Tables(i), .DbName("."), DomainFilter)
+                                    DomainFilter = "DomainName = ' ' And ServerName = " & mGlob.Quotes(Replace(varServersff, "\", "")) & FilterData(strReportID)
+                                    mGlob.Zap(Tables(i), .DbName("."), DomainFilter)
                                     ' Status rows match the server string as passed, backslashes
                                     ' included. The trailing % also catches IDs that share the
                                     ' prefix, so "Report1" clears "Report16" rows as well.
-                                    Zapper.Zap("tblStatus", .DbName("."), "Src=" & Zapper.Quotes(varServers(tsii)) & " And ReportName Like " & Zapper.Quotes(strReportID & "%"))
+                                    mGlob.Zap("tblStatus", .DbName("."), "Src=" & mGlob.Quotes(varServers(tsii)) & " And ReportName Like " & mGlob.Quotes(strReportID & "%"))
                                 Next
 Label1:
                             Next
@@ -72,11 +72,11 @@ Label1:
                                     If RepSrc.StartsWith("\\") Then
                                         RepSrc = RepSrc.Replace("\\", "").Trim
                                     End If
-                                    DomainFilter = "DomainName = ' ' And ServerName = " & Zapper.Quotes(Replace(RepSrc, "\", "")) & FilterData(strReportID)
+                                    DomainFilter = "DomainName = ' ' And ServerName = " & mGlob.Quotes(Replace(RepSrc, "\", "")) & FilterData(strReportID)
                                     ' Each computer has its own database, named NTFS_AUDITOR plus
                                     ' "-" plus the machine name.
-                                    Zapper.ZapSQLTable(Tables(i), NTFSSecurityManagementSuiteCommon.mGlob.NTFS_AUDITOR & "-" & My.Computer.Name, DomainFilter)
-                                    Zapper.ZapSQLTable("[BRtblStatus]", NTFSSecurityManagementSuiteCommon.mGlob.NTFS_AUDITOR & "-" & My.Computer.Name, "Src=" & Zapper.Quotes(varServers(tsii)) & " And ReportName Like " & Zapper.Quotes(strReportID & "%"))
+                                    mGlob.ZapSQLTable(Tables(i), NTFSSecurityManagementSuiteCommon.mGlob.NTFS_AUDITOR & "-" & My.Computer.Name, DomainFilter)
+                                    mGlob.ZapSQLTable("[BRtblStatus]", NTFSSecurityManagementSuiteCommon.mGlob.NTFS_AUDITOR & "-" & My.Computer.Name, "Src=" & mGlob.Quotes(varServers(tsii)) & " And ReportName Like " & mGlob.Quotes(strReportID & "%"))
                                 Next
 Label2:
                             Next
@@ -101,7 +101,7 @@ Label2:
                         If Trim(varServers(tsii)) = "" Then GoTo Label3
                         ' This always queries tblStatus through DbName("."), whatever the back
                         ' end, and needs an exact ReportName match.
-                        If Not Zapper.HasData("Select ReportStatus from tblStatus" & " Where Src=" & Zapper.Quotes(varServers(tsii)) & "And ReportName=" & Zapper.Quotes(strReportID), .DbName(".")) Then
+                        If Not mGlob.HasData("Select ReportStatus from tblStatus" & " Where Src=" & mGlob.Quotes(varServers(tsii)) & "And ReportName=" & mGlob.Quotes(strReportID), .DbName(".")) Then
                             ReportSrcServer = ReportSrcServer + 1
                             ' The array is one slot longer than the count, so after two servers it
                             ' holds indices 0 to 2 with the last slot empty.

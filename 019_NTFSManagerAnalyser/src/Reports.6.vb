@@ -29,16 +29,16 @@ Partial Public Class Reports
         nDomain = 0
 
         If strReportID = "Report222" Or strReportID = "Report211" Or strReportID = "Report213" Or strReportID = "Report214" Or strReportID = "Report224" Then
-            FileClassification(strReportID, WndHandle, ABForced, ObjectTypeEnum.ObjectTypeFolders, varSharedFolders, collectionstatus)
+            CollectSharedFolderPermissions(strReportID, WndHandle, ABForced, ObjectTypeEnum.ObjectTypeFolders, varSharedFolders, collectionstatus)
             Exit Sub
         ElseIf IsPowerSearch And strReportID = "Report255" Then
-            FolderClassification(ReportName, WndHandle, ABForced, ObjectTypeEnum.ObjectTypeFolders, varSharedFolders, collectionstatus)
+            SearchSharedFolderPermissions(ReportName, WndHandle, ABForced, ObjectTypeEnum.ObjectTypeFolders, varSharedFolders, collectionstatus)
             Exit Sub
         ElseIf IsPowerSearch And strReportID = "Report256" Then
-            FileListingbyTrusteeName(ReportName, WndHandle, ABForced, collectionstatus)
+            SearchSharedFolderPermissions(ReportName, WndHandle, ABForced, collectionstatus)
             Exit Sub
         ElseIf strReportID = "Report223" Or strReportID = "Report212" Or strReportID = "Report215" Or strReportID = "Report225" Then
-            FileClassification(strReportID, WndHandle, ABForced, ObjectTypeEnum.ObjectTypeFiles, varSharedFolders, collectionstatus)
+            CollectSharedFolderPermissions(strReportID, WndHandle, ABForced, ObjectTypeEnum.ObjectTypeFiles, varSharedFolders, collectionstatus)
             Exit Sub
         End If
 
@@ -91,14 +91,14 @@ Partial Public Class Reports
         End If
 
         If strReportID = "Report114" Then
-            Report114(strReportID, WndHandle, ABForced, varDomains, varServers, varGroups)
+            CollectGroupMembers(strReportID, WndHandle, ABForced, varDomains, varServers, varGroups)
             Exit Sub
         End If
 
         If strReportID = "Report16" Or strReportID = "Report17" Then
             mDomainName = String.Empty
             mDomainName = VB6.Format(Today, " dd mmm yyyy") & " " & TimeOfDay
-            Call CollectDirectInfo(strReportID, WndHandle, mDomainName, varDomains, varServers, Nothing, Nothing, Nothing, Nothing)
+            Call CollectData(strReportID, WndHandle, mDomainName, varDomains, varServers, Nothing, Nothing, Nothing, Nothing)
             Exit Sub
         End If
 

@@ -53,7 +53,7 @@ Partial Public Class Reports
         Dim pRs As Object = Nothing
         Dim pRs2 As Object = Nothing
         Dim pRs3 As Object = Nothing
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objNTFSCmd.IsMDB = False
             ' The query uses Where 1=2, so it returns no rows: an empty recordset with the table's
             ' columns, which the collector fills. If opening it fails, nothing is collected.
@@ -65,7 +65,7 @@ Partial Public Class Reports
                 If Not GetSQLRecordSet(pRs, pRs3, NTFS_AUDITOR & "-" & My.Computer.Name, "Select * from [" & yqOS1.Gstr_TableTimeStamp & "tblShareSecurity] Where 1=2") Then Exit Sub
                 objNTFSCmd.rsShareSecurity = pRs3
             End If
-        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.MDB Then
+        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objNTFSCmd.IsMDB = True
         End If
         If Not IsNothing(FolderToAnalyse) = True Then
@@ -77,10 +77,10 @@ Partial Public Class Reports
                             If Trim(FolderToAnalyse(j)) <> "" Then
                                 Dim ReportStatusSQL = String.Empty
                                 Dim ReportStatusDatabase = String.Empty
-                                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.MDB Then
+                                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                     ReportStatusSQL = "Select ReportStatus from tblStatus Where Src=" & Quotes(FolderToAnalyse(j)) & "And ReportName =" & Quotes(AllSharesName(i))
                                     ReportStatusDatabase = db.DbName(".")
-                                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                     ReportStatusSQL = "Select ReportStatus from [" & yqOS1.Gstr_TableTimeStamp & "tblStatus] Where [Src]=" & Quotes(FolderToAnalyse(j)) & "And [ReportName] =" & Quotes(AllSharesName(i))
                                     ReportStatusDatabase = NTFS_AUDITOR & "-" & My.Computer.Name
                                 End If
@@ -119,7 +119,7 @@ Partial Public Class Reports
                                     ' The database argument is the database file name for the MDB
                                     ' backend and the single SQL database name for the other
                                     ' backend.
-                                    AutoCreateReports(FolderToAnalyseData(m), AllSharesName(i), IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.MDB, db.DbName("."), db.SingleSQLDbName(".")), Nothing, TypeofFolder)
+                                    AutoCreateReports(FolderToAnalyseData(m), AllSharesName(i), IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, db.DbName("."), db.SingleSQLDbName(".")), Nothing, TypeofFolder)
                                 End If
                             Next
                         End If
@@ -139,10 +139,10 @@ Partial Public Class Reports
                             If Trim(DomainFolderToAnalyse(j)) <> "" Then
                                 Dim ReportStatusSQL = String.Empty
                                 Dim ReportStatusDatabase = String.Empty
-                                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.MDB Then
+                                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                     ReportStatusSQL = "Select ReportStatus from tblStatus Where Src=" & Quotes(DomainFolderToAnalyse(j)) & "And ReportName =" & Quotes(AllSharesName(i))
                                     ReportStatusDatabase = db.DbName(".")
-                                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                     ReportStatusSQL = "Select ReportStatus from [" & yqOS1.Gstr_TableTimeStamp & "tblStatus] Where Src=" & Quotes(DomainFolderToAnalyse(j)) & "And ReportName =" & Quotes(AllSharesName(i))
                                     ReportStatusDatabase = NTFS_AUDITOR & "-" & My.Computer.Name
                                 End If
@@ -165,7 +165,7 @@ Partial Public Class Reports
                                 If Trim(DomainFolderToAnalyseData(m)) <> "" Then
 
 
-                                    AutoCreateReports(DomainFolderToAnalyseData(m), AllSharesName(i), IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.MDB, db.DbName("."), db.SingleSQLDbName(".")), Nothing, TypeofFolder)
+                                    AutoCreateReports(DomainFolderToAnalyseData(m), AllSharesName(i), IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, db.DbName("."), db.SingleSQLDbName(".")), Nothing, TypeofFolder)
                                 End If
 
                             Next
@@ -180,7 +180,7 @@ Partial Public Class Reports
         objNTFSCmd = Nothing
         ' Recordsets and the connection exist only for the Access backend. The recordsets are
         ' closed before the connection they use.
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordsetEx(pRs2)
             CloseRecordsetEx(pRs3)
             CloseDBConnectionEx(pRs)

@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports Pelvera.Windows.Application
-Imports Collector = Pelvera.NTFSManager.Collector.NTFSManagerCollector
+Imports Collector = NTFSSecurityManagementSuiteCommon.mGlob
 Imports NTFSSecurityManagementSuiteCommon
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
