@@ -90,34 +90,6 @@ Partial Public Class PermissionManager
         Return sidvalue
     End Function
 
-    Private Function GetAccountSid(ByVal username As String, ByVal systemname As String) As String
-        Dim cbSid As Integer = 0
-        Dim cchDomain As Integer = 0
-        Dim peUse As Integer
-        Dim pSid As IntPtr = IntPtr.Zero
-        Dim pStr As IntPtr = IntPtr.Zero
-        Dim result As String = String.Empty
-        Try
-            ' The first call only reports the buffer sizes needed.
-            LookupAccountName(systemname, username, IntPtr.Zero, cbSid, Nothing, cchDomain, peUse)
-            If cbSid > 0 Then
-                pSid = Marshal.AllocHGlobal(cbSid)
-                Dim domain As New String(" "c, cchDomain)
-                If LookupAccountName(systemname, username, pSid, cbSid, domain, cchDomain, peUse) Then
-                    If ConvertSidToStringSid(pSid, pStr) Then
-                        result = Marshal.PtrToStringAuto(pStr)
-                    End If
-                End If
-            End If
-        Catch ex As Exception
-            mGlob.WriteToLog(Err.Number, Err.Description, ModuleName, "GetAccountSid")
-        Finally
-            If pSid <> IntPtr.Zero Then Marshal.FreeHGlobal(pSid)
-            If pStr <> IntPtr.Zero Then Marshal.FreeHGlobal(pStr)
-        End Try
-        Return result
-    End Function
-
     ''' <summary>
     ''' "\\srv\share\dir" gives "srv"; a path that is not UNC gives an empty string.
     ''' </summary>

@@ -26,7 +26,7 @@ Public Class ActiveDirectoryObjectParser
         ByRef cbDomainName As Integer,
         ByRef use As Integer) As Boolean
 
-    Private Declare Auto Function LookupAccountName Lib "advapi32.dll" (
+    Friend Declare Auto Function LookupAccountName Lib "advapi32.dll" (
     ByVal systemName As String,
     ByVal accountName As String,
     ByVal sid As IntPtr,

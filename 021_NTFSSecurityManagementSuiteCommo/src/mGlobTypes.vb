@@ -13,6 +13,38 @@ Partial Public Module mGlob
     Public GStr_ResourceName As String
 
     ''' <summary>
+    ''' The account as a SID string ("S-1-5-..."), looked up on systemname (this computer when
+    ''' empty); an empty string when it cannot be resolved.
+    ''' </summary>
+    Public Function GetAccountSid(ByVal username As String, ByVal systemname As String) As String
+        Dim cbSid As Integer = 0
+        Dim cchDomain As Integer = 0
+        Dim peUse As Integer
+        Dim pSid As IntPtr = IntPtr.Zero
+        Dim pStr As IntPtr = IntPtr.Zero
+        Dim result As String = String.Empty
+        Try
+            ' The first call only reports the buffer sizes needed.
+            ActiveDirectoryObjectParser.LookupAccountName(systemname, username, IntPtr.Zero, cbSid, Nothing, cchDomain, peUse)
+            If cbSid > 0 Then
+                pSid = Marshal.AllocHGlobal(cbSid)
+                Dim domain As New String(" "c, cchDomain)
+                If ActiveDirectoryObjectParser.LookupAccountName(systemname, username, pSid, cbSid, domain, cchDomain, peUse) Then
+                    If ActiveDirectoryObjectParser.ConvertSidToStringSid(pSid, pStr) Then
+                        result = Marshal.PtrToStringAuto(pStr)
+                    End If
+                End If
+            End If
+        Catch ex As Exception
+            WriteToLog(Err.Number, Err.Description, "mGlob", "GetAccountSid")
+        Finally
+            If pSid <> IntPtr.Zero Then Marshal.FreeHGlobal(pSid)
+            If pStr <> IntPtr.Zero Then Marshal.FreeHGlobal(pStr)
+        End Try
+        Return result
+    End Function
+
+    ''' <summary>
     ''' The back end held in ADConnectionManager.BackEndDatabase: 0 is the local Access file, 1 is
     ''' SQL Server.
     ''' </summary>

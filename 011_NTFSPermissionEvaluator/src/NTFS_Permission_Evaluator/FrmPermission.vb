@@ -1409,14 +1409,13 @@ Public Class FrmPermission
             Next
 
             mGlob.TaskStatusReport(status, strerrormessage)
-            Me.Close()
         Catch exp As Exception
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, exp.Message, "NTFS Share Evaluator", "Collect")
 
         Finally
-            ' Close runs again in Finally so that the dialog, which has no control box, also
-            ' closes after an exception.
-            Me.Close()
+            ' Close runs in Finally, on the form's own thread, so that the dialog, which has no
+            ' control box, also closes after an exception.
+            Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
         End Try
 
     End Sub
