@@ -148,11 +148,11 @@ Friend Class BrowseComputersForm
             ' receives it.
             If optNetBrowser.Checked Then
 
-                ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationModeType.NetMode
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
 
             ElseIf optAD.Checked Then
 
-                ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationModeType.ADMode
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration
 
             End If
 
@@ -173,12 +173,12 @@ Friend Class BrowseComputersForm
                             ' domains were listed, so this domain's computers are loaded here
                             ' before they are copied.
                             If nodeEnterprise.FirstNode.ImageKey = "torch" Then
-                                If ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationModeType.NetMode Then
+                                If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                                     Dim blnsqlservers As Boolean
-                                    blnsqlservers = ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDataBaseType.MDB
+                                    blnsqlservers = ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
                                     HostfileName = "Hosts.lst"
                                     AppHelpers.LoadComputersToTree(IIf(blnsqlservers, mGlob.CurrentPath(HostfileName, True), ADConnectionManager.GetSQLDBName), nodeEnterprise, m_DBObject, Me.tvwEnterprise, lstrErrorLogFileName, "SCPRCOMP")
-                                ElseIf ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationModeType.ADMode Then
+                                ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
                                     AppHelpers.LoadComputersToTreeForAD(nodeEnterprise, Me.tvwEnterprise, lstrErrorLogFileName, "SCPRCOMP")
                                 End If
                                 ' The domain was ticked before its computers existed, so the newly
@@ -404,7 +404,7 @@ Friend Class BrowseComputersForm
 
         ' MDB uses "[tblServers]". SQL adds the table prefix, so a prefix "abc_" gives
         ' "[abc_SCPRCOMPtblServers]".
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDataBaseType.MDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strTablename = "[tblServers]"
         Else
             strTablename = "[" & ADConnectionManager.GetSQLTablesName() & "SCPRCOMPtblServers]"
@@ -412,7 +412,7 @@ Friend Class BrowseComputersForm
         ' The data source is picked the same way as in every LoadComputersToTree call, Hosts.lst
         ' for MDB and otherwise the SQL database name, so the cleared table is the one later
         ' loaded.
-        m_DBObject.DeleteRecords(strTablename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDataBaseType.MDB, mGlob.CurrentPath("Hosts.lst", True), ADConnectionManager.GetSQLDBName()), "")
+        m_DBObject.DeleteRecords(strTablename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath("Hosts.lst", True), ADConnectionManager.GetSQLDBName()), "")
     End Sub
 
     Private Sub frmBrowseComputers_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
@@ -430,9 +430,9 @@ Friend Class BrowseComputersForm
                 ' Lets the expand repaint before window updates are locked during the load.
                 Application.DoEvents()
                 AppHelpers.LockWindowUpdate(Me.Handle.ToInt32)
-                If ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationModeType.NetMode Then
+                If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                     Dim blnsqlservers As Boolean
-                    blnsqlservers = ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDataBaseType.MDB
+                    blnsqlservers = ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
                     Dim HostfileName As String = "Hosts.lst"
                     AppHelpers.LoadComputersToTree(IIf(blnsqlservers, mGlob.CurrentPath(HostfileName, True), ADConnectionManager.GetSQLDBName), objExpandingNode, m_DBObject, Me.tvwEnterprise, lstrErrorLogFileName, "SCPRCOMP")
                 Else
@@ -731,9 +731,9 @@ ModuleError:
 
                 If Not nodeDomain Is Nothing Then
 
-                    If ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationModeType.NetMode Then
+                    If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                         Dim blnsqlservers As Boolean
-                        blnsqlservers = ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDataBaseType.MDB
+                        blnsqlservers = ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
                         Dim HostfileName As String = "Hosts.lst"
                         AppHelpers.LoadComputersToTree(IIf(blnsqlservers, mGlob.CurrentPath(HostfileName, True), ADConnectionManager.GetSQLDBName), nodeDomain, m_DBObject, Me.tvwEnterprise, lstrErrorLogFileName, "SCPRCOMP")
                     Else
@@ -756,7 +756,7 @@ ModuleError:
     ''' </summary>
     Private Sub cmdNewDirectoryContext_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdNewDirectoryContext.Click
         Try
-            If ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationModeType.ADMode Then
+            If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
                 Dim objDirectoryInfo As String = ""
                 Dim blnDirectoryInfo As Boolean = False
                 ADConnectionManager.GetBindingOptions(objDirectoryInfo, blnDirectoryInfo, Nothing, True)
@@ -887,7 +887,7 @@ ModuleError:
             tvwEnterprise.Nodes.Clear()
             If optNetBrowser.Checked Then
 
-                ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationModeType.NetMode
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
                 chkADDomainControllers.Enabled = False
                 chkADServers.Enabled = False
                 chkADWorkstations.Enabled = False
@@ -902,9 +902,9 @@ ModuleError:
                 chkADWorkstations.Checked = ADConnectionManager.IsADWorkstations
                 chkADServers.Checked = ADConnectionManager.IsADServers
                 chkADDomainControllers.Checked = ADConnectionManager.IsADDomainControllers
-                ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationModeType.ADMode
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration
             End If
-            If ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationModeType.ADMode Then
+            If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
                 LoadDomainsToTreeForAD(tvwEnterprise, False)
             Else
                 LoadDomainsToTree(tvwEnterprise)
@@ -1087,7 +1087,7 @@ ModuleError:
     ''' </summary>
     Private Sub cmdRefresh_Click(sender As System.Object, e As System.EventArgs) Handles cmdRefresh.Click
         Try
-            If ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationModeType.ADMode Then
+            If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
                 LoadDomainsToTreeForAD(tvwEnterprise, False)
             Else
                 LoadDomainsToTree(tvwEnterprise)

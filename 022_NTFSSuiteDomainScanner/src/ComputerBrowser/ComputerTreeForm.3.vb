@@ -37,9 +37,9 @@ Partial Friend Class ComputerTreeForm
         sqlRecordset = Nothing
         isFound = False
         hasServers = False
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDB.MDBBack Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             baseQuery = "Select * from [tblServers]"
-        ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDB.SQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             baseQuery = "Select * from [" + ADConnectionManager.GetSQLTablesName + "MainDBtblServers]"
         End If
         result = True
@@ -49,15 +49,15 @@ Partial Friend Class ComputerTreeForm
         query = baseQuery & " where [Domain Name]='" & Replace(domain, "'", "''") & "'"
 
         ' For Access this is the database file path; for SQL Server it is the database name.
-        databasePath = IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDB.MDBBack, mGlob.CurrentPath("NTFSSAMain.lst", True), ADConnectionManager.GetSQLDBName)
+        databasePath = IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath("NTFSSAMain.lst", True), ADConnectionManager.GetSQLDBName)
         ' Discovery runs only when the domain has no stored rows, so stored computers are not
         ' looked up again.
         If mGlob.HasData(query, databasePath) = False Then
             arkInfo = CreateObject("NTFSSecSuiteSupport.ARKInfo")
             arkInfo.ErrorLogFileName = mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDB.MDBBack Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 arkInfo.IsMDB = True
-            ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDB.SQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 arkInfo.IsMDB = False
                 ' The "where 1=2" query returns no rows but carries the table's columns, and that
                 ' recordset is handed to the support object. If it cannot be opened, the function
@@ -75,14 +75,14 @@ Partial Friend Class ComputerTreeForm
                                       0)
             ' The SQL connection opened for discovery is closed here. The tree is read through a
             ' separate connection below.
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDB.SQL Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 mGlob.CloseRecordsetEx(sqlRecordset)
                 mGlob.CloseDBConnectionEx(sqlConnection)
             End If
             arkInfo = Nothing
         End If
         ' The table is queried again after any discovery, so rows added by discovery are shown.
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDB.MDBBack Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             connection = CreateObject("ADODB.Connection")
             recordset = CreateObject("ADODB.Recordset")
             mGlob.OpenConnection(connection, mGlob.CurrentPath("NTFSSAMain.lst", True))
@@ -90,7 +90,7 @@ Partial Friend Class ComputerTreeForm
                 mGlob.CursorTypeEnum.adOpenForwardOnly,
                 mGlob.LockTypeEnum.adLockReadOnly,
                 mGlob.CursorLocationEnum.adUseClient)
-        ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDB.SQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ' If the connection fails, recordset stays Nothing and the EOF test below raises an
             ' error, which goes to the log.
             If mGlob.OpenDBConnectionEx(connection, ADConnectionManager.GetSQLDBName) = True Then
@@ -250,7 +250,7 @@ Partial Friend Class ComputerTreeForm
 ' Both the normal and the error path end here, so the recordset and connection are always closed
 ' with the methods that match the back end.
 Exit_Label:
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDB.MDBBack Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             mGlob.CloseRecordset(recordset, True)
             mGlob.CloseConnection(connection)
         Else

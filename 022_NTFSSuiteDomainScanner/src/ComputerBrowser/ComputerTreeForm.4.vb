@@ -125,12 +125,12 @@ Namespace ComputerBrowser
             ' triggers a fresh domain list.
             If AB_Forced Then
 
-                If ADConnectionManager.BackEndDatabase = BackendDatabase.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     'We need to zap a few tables..
                     Zap("tblDomains", CurrentPath("NTFSSAMain.lst"))
                     Zap("tblServers", CurrentPath("NTFSSAMain.lst"))
                     strSQL = "Select * from [tblDomains]"
-                ElseIf ADConnectionManager.BackEndDatabase = BackendDatabase.SQLServer Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ZapSQLTable("[" + ADConnectionManager.GetSQLTablesName() + "MainDBtblDomains]", ADConnectionManager.GetSQLDBName)
                     ZapSQLTable("[" + ADConnectionManager.GetSQLTablesName() + "MainDBtblServers]", ADConnectionManager.GetSQLDBName)
 
@@ -138,9 +138,9 @@ Namespace ComputerBrowser
 
                 End If
             Else
-                If ADConnectionManager.BackEndDatabase = BackendDatabase.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     strSQL = "Select * from [tblDomains]"
-                ElseIf ADConnectionManager.BackEndDatabase = BackendDatabase.SQLServer Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                     strSQL = "Select * from [" + ADConnectionManager.GetSQLTablesName() + "MainDBtblDomains]"
 
@@ -148,7 +148,7 @@ Namespace ComputerBrowser
             End If
 
             ' The SQL backend is checked by database name, and Access by the list file path.
-            If Not HasData(strSQL, IIf((ADConnectionManager.BackEndDatabase = BackendDatabase.SQLServer), ADConnectionManager.GetSQLDBName(), CurrentPath("NTFSSAMain.lst"))) Then
+            If Not HasData(strSQL, IIf((ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer), ADConnectionManager.GetSQLDBName(), CurrentPath("NTFSSAMain.lst"))) Then
 
                 ' Only the "greencomputer" picture records the refresh time.
                 If AStr_SelPict = "greencomputer" Then
@@ -161,7 +161,7 @@ Namespace ComputerBrowser
                 With ARKObject
                     .ErrorLogFileName = CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")
 
-                    If ADConnectionManager.BackEndDatabase = BackendDatabase.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         .IsMDB = True
                     Else
                         .IsMDB = False
@@ -181,7 +181,7 @@ Namespace ComputerBrowser
 
                 ' The SQL recordset and connection are only needed by GetDomainList, so they are
                 ' closed right after it.
-                If ADConnectionManager.BackEndDatabase <> BackendDatabase.Access Then
+                If ADConnectionManager.BackEndDatabase <> mGlob.backendDatabase.MSAccess Then
                     CloseRecordsetEx(rs_PRIMARY_SET)
                     CloseDBConnectionEx(con_PRIMARY_CONN)
                 End If
@@ -192,7 +192,7 @@ Namespace ComputerBrowser
             DBConn = CreateObject("ADODB.Connection")
             rs_DOMAIN = CreateObject("ADODB.Recordset")
 
-            If ADConnectionManager.BackEndDatabase = BackendDatabase.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 DBConn = CreateObject("ADODB.Connection")
                 rs_DOMAIN = CreateObject("ADODB.Recordset")
@@ -201,7 +201,7 @@ Namespace ComputerBrowser
                 If b_TR_DB Then
                     b_TR_RS = OpenRecordSet(rs_DOMAIN, "Select * from [tblDomains]", DBConn, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
                 End If
-            ElseIf ADConnectionManager.BackEndDatabase = BackendDatabase.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 b_TR_DB = OpenDBConnectionEx(DBConn, _dataHandler.SingleSQLDbName("DomainList"))
                 If b_TR_DB Then
                     b_TR_RS = OpenRecordsetEx(DBConn, rs_DOMAIN, "Select * from [" + ADConnectionManager.GetSQLTablesName() + "MainDBtblDomains]")
@@ -258,7 +258,7 @@ Namespace ComputerBrowser
 Exit_Sub:
 
             ' Closes with the helpers that match how the objects were opened for each backend.
-            If ADConnectionManager.BackEndDatabase = BackendDatabase.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(rs_DOMAIN, True)
                 CloseConnection(DBConn)
             Else
@@ -282,7 +282,7 @@ Err_Sub:
             Dim strCriteria As String
             Dim strResourceTableName As String = String.Empty
 
-            If ADConnectionManager.BackEndDatabase = BackendDatabase.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 If blnFromSchedule Then
                     strSQLConnectionName = _dataHandler.DbName("TempScheduleInfo")
                 Else
@@ -317,7 +317,7 @@ Err_Sub:
                 strCriteria = strCriteria & " AND [TaskName] IS NULL"
 
             End If
-            If ADConnectionManager.BackEndDatabase = BackendDatabase.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Zap(strTableName, strSQLConnectionName, strCriteria)
             Else
                 ZapSQLTable(strTableName, strSQLConnectionName, strCriteria)

@@ -33,7 +33,7 @@ Partial Friend Class ComputerTreeForm
         Dim strReportHostInputTableName As String
         ' ** Get scheduled table for all database
 
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If blnFromSchedule = True Then
                 strDBName = _dataHandler.DbName("TempScheduleInfo")
             Else
@@ -61,7 +61,7 @@ Partial Friend Class ComputerTreeForm
         End If
 
         ' ** Only for Access database
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ConnObject = CreateObject("ADODB.Connection")
             ' ** Open up connection
             blnFound = OpenConnection(ConnObject, strDBName)
@@ -93,13 +93,13 @@ Partial Friend Class ComputerTreeForm
                 ReportHostInputRSTObject("Profile Name") = strProfileName
                 ReportHostInputRSTObject("Profile Type") = ProfileType
                 ReportHostInputRSTObject.Update()
-                If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(ReportHostInputRSTObject)
                 Else
                     CloseRecordsetEx(ReportHostInputRSTObject)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(ConnObject)
             Else
                 CloseDBConnectionEx(ConnObject)
@@ -108,12 +108,12 @@ Partial Friend Class ComputerTreeForm
 ' Both the normal path and the error path (via Resume L0) end here, so the close helpers can run a
 ' second time. They can also get Nothing if the error came before the objects were created.
 L0:
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(ReportHostInputRSTObject)
         Else
             CloseRecordsetEx(ReportHostInputRSTObject)
         End If
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(ConnObject)
         Else
             CloseDBConnectionEx(ConnObject)
@@ -139,7 +139,7 @@ L1:
         Dim strReportHostInputTable As String
 
         ' ** Find database and field name
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If IsSearchReport = False Then
                 strDBName = _dataHandler.DbName("Reports")
             Else
@@ -165,7 +165,7 @@ L1:
         strSQLStr = strSQLStr
 
         ' ** First, zap the input options already stored (if any)
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Zap(strReportHostInputTable, strDBName, strSQLStr)
         Else
             ZapSQLTable(strReportHostInputTable, strDBName, strSQLStr)
@@ -201,7 +201,7 @@ L1:
 
         ' ** Get scheduled table for all database
 
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strDBName = _dataHandler.DbName("Reports")
         Else
             strDBName = _dataHandler.SingleSQLDbName("Reports")
@@ -212,7 +212,7 @@ L1:
 
         ' ** Firstly, clear previous input (if any) for this report
         strSQLStatement = "Delete from " & strReportHostInputTableName & " WHERE [Report Name] = " & AppHelpers.Quotes(strReportName)
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ConnObject = CreateObject("ADODB.Connection")
             ' ** Open up connection
             blnFound = OpenConnection(ConnObject, strDBName)
@@ -227,7 +227,7 @@ L1:
             ' ** Execute SQL
             ConnObject.Execute(strSQLStatement, , 128)
 
-            If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHostInputRSTObject = CreateObject("ADODB.Recordset")
                 blnRecOpen = OpenRecordSet(ReportHostInputRSTObject, "SELECT * FROM " & strReportHostInputTableName & " WHERE 1=2", ConnObject)
             Else
@@ -241,25 +241,25 @@ L1:
                 ReportHostInputRSTObject("Profile Name") = strProfileName
                 ReportHostInputRSTObject("Profile Type") = ProfileType
                 ReportHostInputRSTObject.Update()
-                If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(ReportHostInputRSTObject)
                 Else
                     CloseRecordsetEx(ReportHostInputRSTObject)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(ConnObject)
             Else
                 CloseDBConnectionEx(ConnObject)
             End If
         End If
 L0:
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(ReportHostInputRSTObject)
         Else
             CloseRecordsetEx(ReportHostInputRSTObject)
         End If
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(ConnObject)
         Else
             CloseDBConnectionEx(ConnObject)
@@ -478,7 +478,7 @@ L1:
 
         ' ** Get scheduled table for all database
 
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If blnFromSchedule = True Then
                 strDBName = _dataHandler.DbName("TempScheduleInfo")
             Else
@@ -504,7 +504,7 @@ L1:
         End If
 
         ' ** Only for Access database
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ConnObject = CreateObject("ADODB.Connection")
             ' ** Open up connection
             blnFound = OpenConnection(ConnObject, strDBName)
@@ -534,13 +534,13 @@ L1:
                     ' enum output.
                     ProfileType = CInt(ReportHostInputRSTObject("Profile Type").Value)
                 End If
-                If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(ReportHostInputRSTObject)
                 Else
                     CloseRecordsetEx(ReportHostInputRSTObject)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(ConnObject)
             Else
                 CloseDBConnectionEx(ConnObject)
@@ -551,12 +551,12 @@ L0:
         ' follows.
         GetReportHostInputOption = iReportHostInputOption
 
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(ReportHostInputRSTObject)
         Else
             CloseRecordsetEx(ReportHostInputRSTObject)
         End If
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(ConnObject)
         Else
             CloseDBConnectionEx(ConnObject)

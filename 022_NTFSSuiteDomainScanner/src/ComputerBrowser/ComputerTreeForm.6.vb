@@ -27,7 +27,7 @@ Partial Friend Class ComputerTreeForm
         Dim FPath As String
 
         Dim resname As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             FPath = _dataHandler.DbName("Reports")
         Else
             FPath = _dataHandler.SingleSQLDbName("Reports")
@@ -40,7 +40,7 @@ Partial Friend Class ComputerTreeForm
         Dim whereClause As String
         whereClause = " WHERE [Report Name] = " & AppHelpers.Quotes(strReportName)
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             cn = CreateObject("ADODB.Connection")
             blnOK = OpenConnection(cn, FPath)
         Else
@@ -52,7 +52,7 @@ Partial Friend Class ComputerTreeForm
         intHostInputOption = 0
 
         If blnOK = True Then
-            If (ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 rs = CreateObject("ADODB.Recordset")
                 ' There is no ORDER BY, so if several rows share the report name, whichever comes
                 ' first is used.
@@ -74,14 +74,14 @@ Partial Friend Class ComputerTreeForm
                     ProfileType = CInt(rs("Profile Type").Value)
 
                 End If
-                If (ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     CloseRecordset(rs, True)
                 Else
                     CloseRecordsetEx(rs)
                 End If
 
             End If
-            If (ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 CloseConnection(cn)
             Else
                 CloseDBConnectionEx(cn)
@@ -93,14 +93,14 @@ Partial Friend Class ComputerTreeForm
 Line1:
         GetPermissionReportHostInputOption = intHostInputOption
 
-        If (ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             CloseRecordset(rs, True)
         Else
             CloseRecordsetEx(rs)
         End If
 
 
-        If (ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             CloseConnection(cn)
         Else
             CloseDBConnectionEx(cn)
@@ -128,7 +128,7 @@ errhandler:
 
         Dim resname As String = String.Empty
         Dim sourcetable As String
-        If (ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             ' Scheduled runs read the TempScheduleInfo store and all other callers read Schedule.
             ' The table name is the same in both.
             If blnFromSchedule Then
@@ -161,7 +161,7 @@ errhandler:
             whereClause = whereClause & " And [Report Name] = " & AppHelpers.Quotes(strReport)
         End If
 
-        If (ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             cn = CreateObject("ADODB.Connection")
             blnOK = OpenConnection(cn, FPath)
             ' If the Access connection fails, no recordset is opened and blnRecordSet stays False.
@@ -186,14 +186,14 @@ errhandler:
                     ' and the error path returns 0.
                     intScanOption = CShort(rs("Scan Option").Value)
                 End If
-                If (ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     CloseRecordset(rs, True)
                 Else
                     CloseRecordsetEx(rs)
                 End If
 
             End If
-            If (ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 CloseConnection(cn)
             Else
                 CloseDBConnectionEx(cn)
@@ -205,14 +205,14 @@ errhandler:
 Line1:
         GetDomainScanOption = intScanOption
 
-        If (ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             CloseRecordset(rs, True)
         Else
             CloseRecordsetEx(rs)
         End If
 
 
-        If (ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             CloseConnection(cn)
         Else
             CloseDBConnectionEx(cn)

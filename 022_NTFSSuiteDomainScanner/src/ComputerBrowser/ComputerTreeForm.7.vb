@@ -30,9 +30,9 @@ Namespace ComputerBrowser
             Dim serverQuery As String = String.Empty
             sqlConnection = Nothing
             sqlRecordset = Nothing
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDBEnum.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 serverQuery = "Select * from [tblServers]"
-            ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDBEnum.SQLServerDB Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' SQL Server table names carry the prefix from GetSQLTablesName; the Access file
                 ' uses the bare name.
                 serverQuery = "Select * from [" & ADConnectionManager.GetSQLTablesName & "MainDBtblServers" & "]"
@@ -43,12 +43,12 @@ Namespace ComputerBrowser
             ' Doubling single quotes keeps a domain name such as ab'c (queried as ab''c) from
             ' ending the SQL literal. When nothing is stored for the domain yet, the collection
             ' component runs first so the query below has rows to read.
-            If mGlob.HasData(serverQuery & " where [Domain Name]='" & Replace(domainName, "'", "''") & "'", IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDBEnum.AccessDB, CurrentPath("NTFSSAMain.lst", True), ADConnectionManager.GetSQLDBName)) = False Then
+            If mGlob.HasData(serverQuery & " where [Domain Name]='" & Replace(domainName, "'", "''") & "'", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), ADConnectionManager.GetSQLDBName)) = False Then
                 arkInfo = CreateObject("NTFSSecSuiteSupport.ARKInfo")
                 arkInfo.ErrorLogFileName = CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDBEnum.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     arkInfo.IsMDB = True
-                ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDBEnum.SQLServerDB Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     arkInfo.IsMDB = False
                     ' The condition 1=2 returns no rows but opens a recordset on the servers
                     ' table, which the component receives through rsSQLConnct. If it cannot be
@@ -60,7 +60,7 @@ Namespace ComputerBrowser
                 End If
                 ' The Access file path is passed for both back ends.
                 arkInfo.GetComputersInDomain(domainName, CurrentPath("NTFSSAMain.lst", True), 0)
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDBEnum.SQLServerDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ' The SQL recordset and connection are closed only after the component has
                     ' finished with them.
                     mGlob.CloseRecordsetEx(sqlRecordset)
@@ -69,12 +69,12 @@ Namespace ComputerBrowser
                 arkInfo = Nothing
             End If
             Dim tempStr() As String
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDBEnum.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 connection = CreateObject("ADODB.Connection")
                 recordset = CreateObject("ADODB.Recordset")
                 mGlob.OpenConnection(connection, CurrentPath("NTFSSAMain.lst", True))
                 mGlob.OpenRecordSet(recordset, "Select * from tblServers where [Domain Name]='" & Replace(domainName, "'", "''") & "'", connection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
-            ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDBEnum.SQLServerDB Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If mGlob.OpenDBConnectionEx(connection, ADConnectionManager.GetSQLDBName) = True Then
                     tempStr = New String() {"Select * from [", ADConnectionManager.GetSQLTablesName, "MainDBtblServers] where [Domain Name]='", Replace(domainName, "'", "''"), "'"}
                     mGlob.OpenRecordsetEx(connection, recordset, String.Concat(tempStr))
@@ -214,7 +214,7 @@ Namespace ComputerBrowser
 CleanUp:
             ' Close routines are chosen by back end to match how the connection and recordset were
             ' opened above.
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDBEnum.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call CloseRecordset(recordset, True)
                 Call CloseConnection(connection)
             Else

@@ -188,7 +188,7 @@ Public Class AccountSelection
 
             ' The status table name depends on the back end: the SQL Server table carries the
             ' GetSQLTablesName prefix, the Access one does not.
-            If ADConnectionManager.BackEndDatabase = ApplicationLibraryEnum.DatabaseToBeUsed.SQLSERVER Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 arrInstanceNames = "[" & ADConnectionManager.GetSQLTablesName & "Enumerationtblstatus]"
             Else
                 arrInstanceNames = "[tblstatus]"
@@ -200,7 +200,7 @@ Public Class AccountSelection
                 ' here. The lookup goes to the Access file AppPath\Enumeration.ark or to the SQL
                 ' Server database named by GetSQLDBName.
                 If HasData("Select [ReportStatus] from " & arrInstanceNames & " where [Src] = " & AppHelpers.Quotes("\\" & vrServerName) & " And [ReportName] = " & AppHelpers.Quotes("Enumeration-UserGroups"), _
-                           IIf(ADConnectionManager.BackEndDatabase = ApplicationLibraryEnum.DatabaseToBeUsed.MSACCESS, System.IO.Path.Combine(UserProfInfoObject.AppPath, ENUMERATION), ADConnectionManager.GetSQLDBName)) = False Then
+                           IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, System.IO.Path.Combine(UserProfInfoObject.AppPath, ENUMERATION), ADConnectionManager.GetSQLDBName)) = False Then
                     intCount = CShort(intCount + 1)
                     ' The three arrays grow together, one slot per queued server, and are read
                     ' later with the same index: server name, user name, password.
@@ -235,7 +235,7 @@ Public Class AccountSelection
             THr.ErrorLogFileName = UserProfInfoObject.ErrorLogFileName
             THr.IsMDB = True
 
-            If ADConnectionManager.BackEndDatabase = ApplicationLibraryEnum.DatabaseToBeUsed.SQLSERVER Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' The "where 1=2" condition returns the column layout with no rows. Each open must
                 ' succeed, or the function exits before any enumeration runs. The same
                 ' rsAllAccounts is passed as the first argument to all three calls.
@@ -249,7 +249,7 @@ Public Class AccountSelection
                 THr.rsSQLConnct = objAccountsRs
                 THr.rsStatus = rsStatus
                 THr.rsErrorInfo = rsErrorInfo
-            ElseIf ADConnectionManager.BackEndDatabase = ApplicationLibraryEnum.DatabaseToBeUsed.MSACCESS Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 THr.IsMDB = True
 
             End If
@@ -313,7 +313,7 @@ L1:
         ObjCon = Nothing
         ObjRs = Nothing
         Try
-            If ADConnectionManager.BackEndDatabase = ApplicationLibraryEnum.DatabaseToBeUsed.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ObjCon = CreateObject("ADODB.Connection")
                 ObjRs = CreateObject("ADODB.Recordset")
                 ObjCon.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & AStr_DbFullName)
@@ -329,7 +329,7 @@ L1:
 
                 mGlob.CloseRecordset(ObjRs, True)
                 mGlob.CloseConnection(ObjCon)
-            ElseIf ADConnectionManager.BackEndDatabase = ApplicationLibraryEnum.DatabaseToBeUsed.SQLSERVER Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If mGlob.OpenDBConnectionEx(ObjCon, AStr_DbFullName) Then
                     If mGlob.OpenRecordsetEx(ObjCon, ObjRs, AStr_Query) Then
 
@@ -345,13 +345,13 @@ L1:
         Catch ex As Exception
             AppHelpers.WriteToLogFile(UserProfInfoObject.ErrorLogFileName, Err.Number, Err.Description, MODULE_NAME, "HasData", "")
         Finally
-            If ADConnectionManager.BackEndDatabase = ApplicationLibraryEnum.DatabaseToBeUsed.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ObjCon = Nothing
                 ObjRs = Nothing
             End If
             ' The SQL objects are closed again here so they are released even when an exception
             ' skipped the close calls above.
-            If ADConnectionManager.BackEndDatabase = ApplicationLibraryEnum.DatabaseToBeUsed.SQLSERVER Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 mGlob.CloseRecordsetEx(ObjRs)
                 mGlob.CloseDBConnectionEx(ObjCon)
 
@@ -374,13 +374,13 @@ L1:
         Dim objSQLConnection As SqlClient.SqlConnection
         Dim objDataSet As DataSet
         Dim objSQLDataAdapter As SqlClient.SqlDataAdapter
-        If ADConnectionManager.BackEndDatabase = ApplicationLibraryEnum.DatabaseToBeUsed.MSACCESS Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If AppHelpers.ISEmpty(strFilter) Then
                 strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] = " & AppHelpers.Quotes("\\" & strServerName)
             Else
                 strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] = " & AppHelpers.Quotes("\\" & strServerName) & " And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = ApplicationLibraryEnum.DatabaseToBeUsed.SQLSERVER Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If AppHelpers.ISEmpty(strFilter) Then
                 strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[tblAllAccounts] where [ServerName] = " & AppHelpers.Quotes("\\" & strServerName)
             Else
@@ -392,7 +392,7 @@ L1:
         objSQLConnection = Nothing
 
         objgrdview.DataSource = Nothing
-        If ADConnectionManager.BackEndDatabase = ApplicationLibraryEnum.DatabaseToBeUsed.MSACCESS Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If AppHelpers.OpenOLEDBConnection(objOLEDBConnection, strDBName) Then
                 objOLEDBAdapter = New OleDb.OleDbDataAdapter(strQuery, objOLEDBConnection)
                 objDataSet = New DataSet
@@ -400,7 +400,7 @@ L1:
                 objgrdview.DataSource = objDataSet.Tables("ResultTable")
             End If
             AppHelpers.CloseOLEDBConnection(objOLEDBConnection)
-        ElseIf ADConnectionManager.BackEndDatabase = ApplicationLibraryEnum.DatabaseToBeUsed.SQLSERVER Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ' In SQL Server mode the query qualifies the table with strDBName, and the connection
             ' is opened with an empty database argument.
             If AppHelpers.OpenSQLConnection(objSQLConnection, String.Empty, UserProfInfoObject.ErrorLogFileName) Then
@@ -732,7 +732,7 @@ L1:
         blnOpenOK = False
         Dim DeleteFlag As Boolean = False
         intRecCount = 0
-        If ADConnectionManager.BackEndDatabase = ApplicationLibraryEnum.DatabaseToBeUsed.MSACCESS Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             blnOpenOK = mGlob.OpenConnection(objSQLConnection, strDatabase)
         Else
             blnOpenOK = mGlob.OpenDBConnectionEx(objSQLConnection, strDatabase)
@@ -747,7 +747,7 @@ L1:
                         intRecCount = CInt(objSQLRecordset("Field1").Value)
 
                     End If
-                    If ADConnectionManager.BackEndDatabase = ApplicationLibraryEnum.DatabaseToBeUsed.MSACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         mGlob.CloseRecordset(objSQLRecordset, True)
                     Else
                         mGlob.CloseRecordsetEx(objSQLRecordset)
@@ -755,7 +755,7 @@ L1:
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = ApplicationLibraryEnum.DatabaseToBeUsed.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mGlob.CloseConnection(objSQLConnection)
             Else
                 mGlob.CloseDBConnectionEx(objSQLConnection)
@@ -765,14 +765,14 @@ L0:
         GetRecordCount = intRecCount
 
         If Not objSQLConnection Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = ApplicationLibraryEnum.DatabaseToBeUsed.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mGlob.CloseConnection(objSQLConnection)
             Else
                 mGlob.CloseDBConnectionEx(objSQLConnection)
             End If
         End If
         If Not objSQLConnection Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = ApplicationLibraryEnum.DatabaseToBeUsed.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mGlob.CloseRecordset(objSQLRecordset, True)
             Else
                 mGlob.CloseRecordsetEx(objSQLRecordset)
@@ -794,7 +794,7 @@ L1:
         Dim strTablename As String = String.Empty
         Try
             strQuery = "[Profile Name]=" & AppHelpers.Quotes(strProfileName)
-            If ADConnectionManager.BackEndDatabase = ApplicationLibraryEnum.DatabaseToBeUsed.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 strTablename = "[tblUserSavedProfiles]"
             Else
                 strTablename = "[" & ADConnectionManager.GetSQLTablesName & "SCPRUSERtblUserSavedProfiles]"

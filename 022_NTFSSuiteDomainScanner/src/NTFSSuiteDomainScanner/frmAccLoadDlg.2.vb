@@ -67,9 +67,9 @@ Partial Public Class frmAccLoadDlg
             ' If neither option is checked, EnumerationMode keeps its earlier value and that value
             ' is saved.
             If optNetBrowser.Checked = True Then
-                ADConnectionManager.EnumerationMode = ADConnectionManager.ExportMode.Regular
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
             ElseIf optAD.Checked = True Then
-                ADConnectionManager.EnumerationMode = ADConnectionManager.ExportMode.AD
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration
             End If
             ' Settings are written to Settings\SQLServerDetails.xml before the dialog closes, so
             ' they persist even if the caller ignores the result.
@@ -226,7 +226,7 @@ Partial Public Class frmAccLoadDlg
                             ' Microsoft Access back ends read from the ENUMERATION file path, and
                             ' other back ends use the SQL database name. Domain controllers use a
                             ' separate loader.
-                            AddDCAllAccountsListToListView(objCurrentNode, strServerName, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DataBase.MicrosoftAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName()), True)
+                            AddDCAllAccountsListToListView(objCurrentNode, strServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName()), True)
                         Else
                             strTemp = String.Empty
                             If objCurrentNode.Parent IsNot Nothing Then
@@ -236,7 +236,7 @@ Partial Public Class frmAccLoadDlg
                             ServerName = strServerName
                             ReferenceTreeNode = objCurrentNode
                             ISScanProfile = True
-                            AddAllWksAccountsListToListView(objCurrentNode, strServerName, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DataBase.MicrosoftAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName()), True)
+                            AddAllWksAccountsListToListView(objCurrentNode, strServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName()), True)
                         End If
                     ElseIf objCurrentNode.Parent.Tag = WK_KEY Then
                         strTemp = String.Empty
@@ -247,7 +247,7 @@ Partial Public Class frmAccLoadDlg
                         ServerName = strServerName
                         ReferenceTreeNode = objCurrentNode
                         ISScanProfile = True
-                        AddAllWksAccountsListToListView(objCurrentNode, strServerName, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DataBase.MicrosoftAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName()), True)
+                        AddAllWksAccountsListToListView(objCurrentNode, strServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName()), True)
                     Else
                         strTemp = String.Empty
                         If objCurrentNode.Parent IsNot Nothing Then
@@ -257,7 +257,7 @@ Partial Public Class frmAccLoadDlg
                         ServerName = strServerName
                         ReferenceTreeNode = objCurrentNode
                         ISScanProfile = True
-                        AddAllWksAccountsListToListView(objCurrentNode, strServerName, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DataBase.MicrosoftAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName()), True)
+                        AddAllWksAccountsListToListView(objCurrentNode, strServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName()), True)
                     End If
                 End If
             End If

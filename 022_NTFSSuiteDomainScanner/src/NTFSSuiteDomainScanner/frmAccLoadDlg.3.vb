@@ -154,7 +154,7 @@ Partial Public Class frmAccLoadDlg
                             ISScanProfile = True
                             ' IIf evaluates both branches, so the enumeration path and the
                             ' database name are both computed whatever the back end is.
-                            AddDCAllAccountsListToListView(objNodeClicked, strObjectName2, CStr(IIf(ADConnectionManager.BackEndDatabase = BackEndDatabaseType.File, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName)), True)
+                            AddDCAllAccountsListToListView(objNodeClicked, strObjectName2, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName)), True)
                         Else
                             strDomainName = String.Empty
                             If Not objNodeClicked.Parent Is Nothing Then strDomainName = objNodeClicked.Parent.Text
@@ -162,7 +162,7 @@ Partial Public Class frmAccLoadDlg
                             ServerName = strObjectName2
                             ReferenceTreeNode = objNodeClicked
                             ISScanProfile = True
-                            AddAllWksAccountsListToListView(objNodeClicked, strObjectName2, CStr(IIf(ADConnectionManager.BackEndDatabase = BackEndDatabaseType.File, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName)), True)
+                            AddAllWksAccountsListToListView(objNodeClicked, strObjectName2, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName)), True)
                         End If
                     ElseIf objNodeClicked.Parent.Tag = WK_KEY Then
                         strDomainName = String.Empty
@@ -171,7 +171,7 @@ Partial Public Class frmAccLoadDlg
                         ServerName = strObjectName2
                         ReferenceTreeNode = objNodeClicked
                         ISScanProfile = True
-                        AddAllWksAccountsListToListView(objNodeClicked, strObjectName2, CStr(IIf(ADConnectionManager.BackEndDatabase = BackEndDatabaseType.File, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName)), True)
+                        AddAllWksAccountsListToListView(objNodeClicked, strObjectName2, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName)), True)
                     Else
                         strDomainName = String.Empty
                         If Not objNodeClicked.Parent Is Nothing Then strDomainName = objNodeClicked.Parent.Text
@@ -179,7 +179,7 @@ Partial Public Class frmAccLoadDlg
                         ServerName = strObjectName2
                         ReferenceTreeNode = objNodeClicked
                         ISScanProfile = True
-                        AddAllWksAccountsListToListView(objNodeClicked, strObjectName2, CStr(IIf(ADConnectionManager.BackEndDatabase = BackEndDatabaseType.File, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName)), True)
+                        AddAllWksAccountsListToListView(objNodeClicked, strObjectName2, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName)), True)
                     End If
                 End If
             End If
@@ -303,9 +303,9 @@ Partial Public Class frmAccLoadDlg
                 Case "AddItems"
                     AddAllItems()
                 Case "AddAllDCAccounts"
-                    AddDCAllAccountsListToListView(ReferenceTreeNode, ServerName, CStr(IIf(ADConnectionManager.BackEndDatabase = BackEndDatabaseType.File, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName)), ISScanProfile)
+                    AddDCAllAccountsListToListView(ReferenceTreeNode, ServerName, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName)), ISScanProfile)
                 Case "AddAllWKAccounts"
-                    AddAllWksAccountsListToListView(ReferenceTreeNode, ServerName, CStr(IIf(ADConnectionManager.BackEndDatabase = BackEndDatabaseType.File, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName)), ISScanProfile)
+                    AddAllWksAccountsListToListView(ReferenceTreeNode, ServerName, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName)), ISScanProfile)
             End Select
         Catch excep As Exception
             ' Errors are logged and not rethrown, so a failed load leaves the node without its

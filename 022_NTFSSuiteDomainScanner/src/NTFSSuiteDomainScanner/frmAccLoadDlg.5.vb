@@ -38,7 +38,7 @@ Partial Public Class frmAccLoadDlg
                                     ' GetSQLDBName are both called every time. The Access file
                                     ' path or the SQL database name is then chosen by
                                     ' BackEndDatabase.
-                                    AddDCAllAccountsListToListView(Node, Node.Text, IIf(ADConnectionManager.BackEndDatabase = TypeOfDatabase.ACCESS_DB, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), True)
+                                    AddDCAllAccountsListToListView(Node, Node.Text, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), True)
                                 Else
                                     Dim sDomain As String = String.Empty
                                     If Node.Parent IsNot Nothing Then
@@ -48,7 +48,7 @@ Partial Public Class frmAccLoadDlg
                                     Collect(Node.Text, sDomain, mGlob.RetrieveDataFromConfiguration, mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True))
                                     ServerName = Node.Text
                                     ReferenceTreeNode = Node
-                                    AddAllWksAccountsListToListView(Node, Node.Text, IIf(ADConnectionManager.BackEndDatabase = TypeOfDatabase.ACCESS_DB, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), True)
+                                    AddAllWksAccountsListToListView(Node, Node.Text, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), True)
                                 End If
                             ElseIf Node.Parent.Tag = WK_KEY Then
                                 Dim sDomain As String = String.Empty
@@ -59,7 +59,7 @@ Partial Public Class frmAccLoadDlg
                                 Collect(Node.Text, sDomain, mGlob.RetrieveDataFromConfiguration, mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True))
                                 ServerName = Node.Text
                                 ReferenceTreeNode = Node
-                                AddAllWksAccountsListToListView(Node, Node.Text, IIf(ADConnectionManager.BackEndDatabase = TypeOfDatabase.ACCESS_DB, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), True)
+                                AddAllWksAccountsListToListView(Node, Node.Text, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), True)
                             Else
                                 Dim sDomain As String = String.Empty
                                 If Node.Parent IsNot Nothing Then
@@ -69,7 +69,7 @@ Partial Public Class frmAccLoadDlg
                                 Collect(Node.Text, sDomain, mGlob.RetrieveDataFromConfiguration, mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True))
                                 ServerName = Node.Text
                                 ReferenceTreeNode = Node
-                                AddAllWksAccountsListToListView(Node, Node.Text, IIf(ADConnectionManager.BackEndDatabase = TypeOfDatabase.ACCESS_DB, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), True)
+                                AddAllWksAccountsListToListView(Node, Node.Text, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), True)
                             End If
                         End If
                     End If
@@ -98,7 +98,7 @@ Partial Public Class frmAccLoadDlg
                         ServerName = SubNode.Text
                         Collect(SubNode.Text, sDomain, mGlob.RetrieveDataFromConfiguration, mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True))
                         ReferenceTreeNode = SubNode
-                        AddDCAllAccountsListToListView(SubNode, SubNode.Text, IIf(ADConnectionManager.BackEndDatabase = TypeOfDatabase.ACCESS_DB, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), True)
+                        AddDCAllAccountsListToListView(SubNode, SubNode.Text, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), True)
                     Else
                         Dim sDomain As String = String.Empty
                         If SubNode.Parent IsNot Nothing Then
@@ -108,7 +108,7 @@ Partial Public Class frmAccLoadDlg
                         Collect(SubNode.Text, sDomain, mGlob.RetrieveDataFromConfiguration, mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True))
                         ServerName = SubNode.Text
                         ReferenceTreeNode = SubNode
-                        AddAllWksAccountsListToListView(SubNode, SubNode.Text, IIf(ADConnectionManager.BackEndDatabase = TypeOfDatabase.ACCESS_DB, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), True)
+                        AddAllWksAccountsListToListView(SubNode, SubNode.Text, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), True)
                     End If
                 ElseIf SubNode.Parent.Tag = WK_KEY Then
                     Dim sDomain As String = String.Empty
@@ -119,7 +119,7 @@ Partial Public Class frmAccLoadDlg
                     Collect(SubNode.Text, sDomain, mGlob.RetrieveDataFromConfiguration, mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True))
                     ServerName = SubNode.Text
                     ReferenceTreeNode = SubNode
-                    AddAllWksAccountsListToListView(SubNode, SubNode.Text, IIf(ADConnectionManager.BackEndDatabase = TypeOfDatabase.ACCESS_DB, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), True)
+                    AddAllWksAccountsListToListView(SubNode, SubNode.Text, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), True)
                 Else
                     Dim sDomain As String = String.Empty
                     If SubNode.Parent IsNot Nothing Then
@@ -129,7 +129,7 @@ Partial Public Class frmAccLoadDlg
                     Collect(SubNode.Text, sDomain, mGlob.RetrieveDataFromConfiguration, mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True))
                     ServerName = SubNode.Text
                     ReferenceTreeNode = SubNode
-                    AddAllWksAccountsListToListView(SubNode, SubNode.Text, IIf(ADConnectionManager.BackEndDatabase = TypeOfDatabase.ACCESS_DB, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), True)
+                    AddAllWksAccountsListToListView(SubNode, SubNode.Text, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), True)
                 End If
             End If
         End If
@@ -162,9 +162,9 @@ Partial Public Class frmAccLoadDlg
 
         ' The enumeration mode picks the source of the domains. With any other mode, nothing is
         ' added to the tree.
-        If ADConnectionManager.EnumerationMode = TypeOfEnumeration.LocalMode Then
+        If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
             PopulateDomainTree(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
-        ElseIf ADConnectionManager.EnumerationMode = TypeOfEnumeration.NetworkMode Then
+        ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
             ADConnectionManager.GetADDomainsEXWithSeperator(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
         End If
 

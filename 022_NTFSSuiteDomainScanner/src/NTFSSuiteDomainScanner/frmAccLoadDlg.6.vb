@@ -20,17 +20,17 @@ Partial Public Class frmAccLoadDlg
         ' Emptying the domain and server tables makes HasData below find no rows, so the support
         ' component fetches the domain list again.
         If AnyBuilder = True Then
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseTypeEnum.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Zap("tblDomains", CurrentPath("NTFSSAMain.lst", True), "")
                 Zap("tblServers", CurrentPath("NTFSSAMain.lst", True), "")
                 Strsl = "Select * from [tblDomains]"
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseTypeEnum.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & "MainDBtblDomains]", ADConnectionManager.GetSQLDBName(), "")
                 ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & "MainDBtblServers]", ADConnectionManager.GetSQLDBName(), "")
                 Strsl = "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblDomains]"
             End If
         Else
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseTypeEnum.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Strsl = "Select * from [tblDomains]"
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                 Strsl = "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblDomains]"
@@ -39,7 +39,7 @@ Partial Public Class frmAccLoadDlg
 
         ' HasData gets the SQL Server database name, or the local list file path when the back end
         ' is Access.
-        Dim issqlbck As Boolean = IIf(ADConnectionManager.BackEndDatabase = BackEndDatabaseTypeEnum.SQLServer, True, False)
+        Dim issqlbck As Boolean = IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer, True, False)
         Dim sqldbbck As String = ADConnectionManager.GetSQLDBName(), dbnameinuse As String = IIf(issqlbck = True, sqldbbck, CurrentPath("NTFSSAMain.lst", True))
 
 
@@ -48,7 +48,7 @@ Partial Public Class frmAccLoadDlg
             If dts = "greencomputer" Then TreeLastRefreshed = Now
             objARKInfo = CreateObject("NTFSSecSuiteSupport.ARKInfo")
             objARKInfo.ErrorLogFileName = CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseTypeEnum.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objARKInfo.IsMDB = True
             Else
                 objARKInfo.IsMDB = False
@@ -60,7 +60,7 @@ Partial Public Class frmAccLoadDlg
             End If
             objARKInfo.GetDomainList(CurrentPath("NTFSSAMain.lst", True))
             ' Only the SQL Server path opened these, so only it closes them.
-            If ADConnectionManager.BackEndDatabase <> BackEndDatabaseTypeEnum.Access Then
+            If ADConnectionManager.BackEndDatabase <> mGlob.backendDatabase.MSAccess Then
                 CloseRecordsetEx(rsSQLrecordset)
                 CloseDBConnectionEx(rsSQLConnct)
             End If
@@ -70,14 +70,14 @@ Partial Public Class frmAccLoadDlg
         Conct = CreateObject("ADODB.Connection")
         Rcset = CreateObject("ADODB.Recordset")
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseTypeEnum.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Conct = CreateObject("ADODB.Connection")
             Rcset = CreateObject("ADODB.Recordset")
             bConnectStatus = OpenConnection(Conct, CurrentPath("NTFSSAmain.lst", True))
             ' Rows are read once, front to back, and never edited, so a forward-only read-only
             ' cursor is enough.
             If bConnectStatus = True Then bRecordSetStatus = OpenRecordSet(Rcset, "Select * from [tblDomains]", Conct, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient)
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseTypeEnum.SQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             bConnectStatus = OpenDBConnectionEx(Conct, ADConnectionManager.GetSQLDBName())
             If bConnectStatus = True Then bRecordSetStatus = OpenRecordsetEx(Conct, Rcset, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblDomains]")
         End If
@@ -142,7 +142,7 @@ Partial Public Class frmAccLoadDlg
 ' Reached both after the loop and through Resume from EH; the close calls must match the back end
 ' that opened the objects.
 Err_Handler:
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseTypeEnum.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(Rcset, True)
             CloseConnection(Conct)
         Else

@@ -192,10 +192,10 @@ Public Sub FillTreeWithComputersEXForShares(ByRef ATTreeView As TreeView, ByRef 
 
     ' Three ways to list the domain's computers: network enumeration, directory lookup with
     ' binding credentials, or the default branch at the end.
-    If ADConnectionManager.EnumerationMode = Server_Enumeration.ntwk_srvc_enum Then
+    If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
 
         Call LoadDomainComputers(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-    ElseIf ADConnectionManager.EnumerationMode = Server_Enumeration.aetest_API Then
+    ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
         Dim StrDomainAtTextApi As String = String.Empty
         ' The domain name comes from the node text when a root node is given, otherwise from
         ' AStr_DomainName.

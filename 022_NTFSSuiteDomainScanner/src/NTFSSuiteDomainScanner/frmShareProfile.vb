@@ -539,7 +539,7 @@ Err_Handler:
     Private Sub frmShareProfile_Load(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles MyBase.Load
         Try
             BuildListviewHeader(Me.grdFolders)
-            If mShareInfo.OperationMode = OperationModeEnum.ModifyProfile Then
+            If mShareInfo.OperationMode = ShareProfileInfo.Modes.Edit Then
                 'For edit profile
                 txtProfileName.ReadOnly = True
                 txtProfileName.Text = mShareInfo.ProfileName
@@ -907,7 +907,7 @@ L1:
             If Not String.IsNullOrEmpty(strShareProfileName) Then
                 If grdFolders.Rows.Count > 0 Then
                     eResult = True
-                    If ShareInfo.OperationMode = OperationModeEnum.ModifyProfile Or Not IsSavedProfileExists(ShareInfo.DatabasePath, strShareProfileName) Then
+                    If ShareInfo.OperationMode = ShareProfileInfo.Modes.Edit Or Not IsSavedProfileExists(ShareInfo.DatabasePath, strShareProfileName) Then
                         eResult = True
                     Else
                         ShowBaloonTooltip(InfoTip, "Profile already exists.", txtProfileName, "Pelvera NTFS Security Management Suite", ToolTipIcon.Info)
@@ -1572,7 +1572,7 @@ Err_Handler:
             If Not String.IsNullOrEmpty(strShareProfileName) Then
                 If grdFolders.Rows.Count > 0 Then
                     eResult = True
-                    If ShareInfo.OperationMode = OperationModeEnum.ModifyProfile Or Not IsSavedProfileExists(ShareInfo.MDBDatabasePath, strShareProfileName) Then
+                    If ShareInfo.OperationMode = ShareProfileInfo.Modes.Edit Or Not IsSavedProfileExists(ShareInfo.MDBDatabasePath, strShareProfileName) Then
                         eResult = True
                     Else
                         ShowBaloonTooltip(InfoTip, "Profile already exists.", txtProfileName, "Pelvera NTFS Security Management Suite", ToolTipIcon.Info)
