@@ -57,8 +57,8 @@ Partial Friend Class ComputerTreeForm
                 ' There is no ORDER BY, so if several rows share the report name, whichever comes
                 ' first is used.
                 blnRecordSet = OpenRecordSet(rs, "SELECT [Host Input Option], [Profile Name], [Profile Type] FROM " _
-                                        & sourcetable & whereClause, cn, CursorTypeEnum.ForwardOnly _
-                                        , LockTypeEnum.ReadOnly, CursorLocationEnum.UseClient)
+                                        & sourcetable & whereClause, cn, CursorTypeEnum.adOpenForwardOnly _
+                                        , LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient)
             Else
                 blnRecordSet = OpenRecordsetEx(cn, rs, "SELECT [Host Input Option], [Profile Name], [Profile Type] FROM " _
                                         & sourcetable & whereClause)
@@ -167,8 +167,8 @@ errhandler:
             ' If the Access connection fails, no recordset is opened and blnRecordSet stays False.
             If blnOK = True Then
                 rs = CreateObject("ADODB.Recordset")
-                blnRecordSet = OpenRecordSet(rs, "Select * from " & sourcetable & whereClause, cn, CursorTypeEnum.ForwardOnly _
-                                        , LockTypeEnum.ReadOnly, CursorLocationEnum.UseClient)
+                blnRecordSet = OpenRecordSet(rs, "Select * from " & sourcetable & whereClause, cn, CursorTypeEnum.adOpenForwardOnly _
+                                        , LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient)
             End If
         Else
             blnOK = OpenDBConnectionEx(cn, FPath)
