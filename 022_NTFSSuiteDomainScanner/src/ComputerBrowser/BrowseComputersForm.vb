@@ -429,7 +429,7 @@ Friend Class BrowseComputersForm
             If objExpandingNode.FirstNode.ImageKey = "torch" Then
                 ' Lets the expand repaint before window updates are locked during the load.
                 Application.DoEvents()
-                AppHelpers.LockWindowUpdate(Me.Handle.ToInt32)
+                mGlob.LockWindowUpdate(Me.Handle.ToInt32)
                 If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                     Dim blnsqlservers As Boolean
                     blnsqlservers = ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
@@ -440,7 +440,7 @@ Friend Class BrowseComputersForm
                 End If
                 ' Each LockWindowUpdate on the form handle must be paired with this release, or
                 ' the window stops repainting.
-                AppHelpers.LockWindowUpdate(0)
+                mGlob.LockWindowUpdate(0)
             End If
 
         End If
@@ -457,7 +457,7 @@ Friend Class BrowseComputersForm
 
             ' When keyboard input is not ignored, the key is treated as a click on the selected
             ' node, so ticks spread the same way as with the mouse.
-            m_bNodeKeyPress = AppHelpers.IgnoreKeyboardInputForNodeSelection(KeyCode)
+            m_bNodeKeyPress = mGlob.IgnoreKeyboardInputForNodeSelection(KeyCode)
 
             If Not m_bNodeKeyPress Then
 
@@ -620,7 +620,7 @@ ModuleExit:
 
 ModuleError:
 
-        If Not AppHelpers.ISEmpty(lstrErrorLogFileName) Then
+        If Not mGlob.ISEmpty(lstrErrorLogFileName) Then
             AppHelpers.WriteToLogFile(lstrErrorLogFileName, Err.Number, Err.Description, C_STR_PROCNAME, "TransferSelectedServers", Nothing)
         End If
         Resume ModuleExit
@@ -650,7 +650,7 @@ ModuleError:
 
         Cursor.Current = Cursors.WaitCursor
 
-        AppHelpers.LockWindowUpdate(Me.Handle.ToInt32)
+        mGlob.LockWindowUpdate(Me.Handle.ToInt32)
 
         objEnterprise.Nodes.Clear()
 
@@ -688,7 +688,7 @@ ModuleError:
 
 ModuleExit:
 
-        AppHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
 
         Cursor.Current = Cursors.Default
 
@@ -701,7 +701,7 @@ ModuleExit:
 
 ModuleError:
 
-        If Not AppHelpers.ISEmpty(lstrErrorLogFileName) Then
+        If Not mGlob.ISEmpty(lstrErrorLogFileName) Then
             AppHelpers.WriteToLogFile(lstrErrorLogFileName, Err.Number, Err.Description, C_STR_PROCNAME, "LoadDomainsToTree", Nothing)
         End If
         Resume ModuleExit
@@ -765,7 +765,7 @@ ModuleError:
 
             End If
         Catch ex As Exception
-            If Not AppHelpers.ISEmpty(lstrErrorLogFileName) Then
+            If Not mGlob.ISEmpty(lstrErrorLogFileName) Then
                 AppHelpers.WriteToLogFile(lstrErrorLogFileName, Err.Number, Err.Description, C_STR_PROCNAME, "cmdNewDirectoryContext_Click", Nothing)
             End If
         End Try
@@ -790,7 +790,7 @@ ModuleError:
 
         Cursor.Current = Cursors.WaitCursor
 
-        AppHelpers.LockWindowUpdate(Me.Handle.ToInt32)
+        mGlob.LockWindowUpdate(Me.Handle.ToInt32)
 
         objEnterprise.Nodes.Clear()
 
@@ -815,14 +815,14 @@ ModuleError:
 
 ModuleExit:
 
-        AppHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
 
         Cursor.Current = Cursors.Default
         Exit Sub
 
 ModuleError:
 
-        If Not AppHelpers.ISEmpty(lstrErrorLogFileName) Then
+        If Not mGlob.ISEmpty(lstrErrorLogFileName) Then
             AppHelpers.WriteToLogFile(lstrErrorLogFileName, Err.Number, Err.Description, C_STR_PROCNAME, "LoadDomainsToTreeForAD", Nothing)
         End If
         Resume ModuleExit
@@ -843,7 +843,7 @@ ModuleError:
         Dim strString As String
         Dim strBuffer() As String
 
-        If Not AppHelpers.ISEmpty(strAccountName) Then
+        If Not mGlob.ISEmpty(strAccountName) Then
 
             Err.Clear()
 

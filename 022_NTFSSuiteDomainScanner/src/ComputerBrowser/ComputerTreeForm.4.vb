@@ -25,7 +25,7 @@ Namespace ComputerBrowser
             ATTreeView.Refresh()
             ' Stops the form from redrawing while nodes are added. It must be paired with
             ' LockWindowUpdate(0) below, or the form stays frozen.
-            AppHelpers.LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
+            mGlob.LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
             var_Profs = Nothing
 
             ' Processing stays True for the whole fill and is reset only at the end of this
@@ -92,7 +92,7 @@ Namespace ComputerBrowser
 
             Processing = False
 
-            AppHelpers.LockWindowUpdate(0)
+            mGlob.LockWindowUpdate(0)
             Cursor.Current = Cursors.Default
         End Sub
 
@@ -303,13 +303,13 @@ Err_Sub:
             ' prefix "P" and resource "R" it is "[PRtblReportHostInputSettings]". For Access the
             ' resource name is always empty.
             strTableName = "[" + ADConnectionManager.GetSQLTablesName() + strResourceTableName + "tblReportHostInputSettings]"
-            strCriteria = "[Report Name] = " & AppHelpers.Quotes(strReportName)
+            strCriteria = "[Report Name] = " & mGlob.Quotes(strReportName)
 
             ' If a schedule has an empty task name, no task filter is added, so every row for the
             ' report is deleted.
             If blnFromSchedule Then
-                If Not AppHelpers.ISEmpty(strTaskName) Then
-                    strCriteria = strCriteria & " And [TaskName] = " & AppHelpers.Quotes(strTaskName)
+                If Not mGlob.ISEmpty(strTaskName) Then
+                    strCriteria = strCriteria & " And [TaskName] = " & mGlob.Quotes(strTaskName)
                 End If
             Else
                 ' Outside schedules, only rows without a task are matched, so scheduled settings

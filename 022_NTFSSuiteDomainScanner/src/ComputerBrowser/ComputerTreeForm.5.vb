@@ -53,11 +53,11 @@ Partial Friend Class ComputerTreeForm
         strReportHostInputTableName = "[" & ADConnectionManager.GetSQLTablesName & strSingleSQLTableName & "tblReportHostInputSettings]"
 
         ' ** Firstly, clear previous input (if any) for this report
-        strSQLStatement = "Delete from " & strReportHostInputTableName & " WHERE [Report Name] = " & AppHelpers.Quotes(strReportName)
+        strSQLStatement = "Delete from " & strReportHostInputTableName & " WHERE [Report Name] = " & mGlob.Quotes(strReportName)
         ' The task filter is added only for a non-empty task name. Without it the delete removes
         ' this report's rows for every task.
-        If Not AppHelpers.ISEmpty(strTaskName) = True Then
-            strSQLStatement = strSQLStatement & " And [TaskName] = " & AppHelpers.Quotes(strTaskName)
+        If Not mGlob.ISEmpty(strTaskName) = True Then
+            strSQLStatement = strSQLStatement & " And [TaskName] = " & mGlob.Quotes(strTaskName)
         End If
 
         ' ** Only for Access database
@@ -89,7 +89,7 @@ Partial Friend Class ComputerTreeForm
                 ReportHostInputRSTObject("Host Input Option") = HostInputOption
                 ' TaskName is only written when one is given, matching the filter used for the
                 ' delete.
-                If Not AppHelpers.ISEmpty(strTaskName) = True Then ReportHostInputRSTObject("TaskName") = strTaskName
+                If Not mGlob.ISEmpty(strTaskName) = True Then ReportHostInputRSTObject("TaskName") = strTaskName
                 ReportHostInputRSTObject("Profile Name") = strProfileName
                 ReportHostInputRSTObject("Profile Type") = ProfileType
                 ReportHostInputRSTObject.Update()
@@ -158,9 +158,9 @@ L1:
 
         ' ** Build input options SQL string
         If IsSearchReport = False Then
-            strSQLStr = "[Report Name] = " & AppHelpers.Quotes(strReportName)
+            strSQLStr = "[Report Name] = " & mGlob.Quotes(strReportName)
         Else
-            strSQLStr = "[TaskName] = " & AppHelpers.Quotes(strSearchReportName)
+            strSQLStr = "[TaskName] = " & mGlob.Quotes(strSearchReportName)
         End If
         strSQLStr = strSQLStr
 
@@ -211,7 +211,7 @@ L1:
         strReportHostInputTableName = "[" & ADConnectionManager.GetSQLTablesName & strSingleSQLTableName & "tblReportHostInputSettings]"
 
         ' ** Firstly, clear previous input (if any) for this report
-        strSQLStatement = "Delete from " & strReportHostInputTableName & " WHERE [Report Name] = " & AppHelpers.Quotes(strReportName)
+        strSQLStatement = "Delete from " & strReportHostInputTableName & " WHERE [Report Name] = " & mGlob.Quotes(strReportName)
         If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ConnObject = CreateObject("ADODB.Connection")
             ' ** Open up connection
@@ -414,8 +414,8 @@ L1:
         Dim lngProfileIndex As Short
         On Error GoTo L1
         ' A blank or whitespace-only name leaves the combo box as it is and shows no message.
-        If Not AppHelpers.ISEmpty(Trim(strProfileName)) Then
-            If AppHelpers.IsItemPresentInList(ScanProfilesComboBox, strProfileName, lngProfileIndex) = True Then
+        If Not mGlob.ISEmpty(Trim(strProfileName)) Then
+            If mGlob.IsItemPresentInList(ScanProfilesComboBox, strProfileName, lngProfileIndex) = True Then
                 If lngProfileIndex >= 0 Then
                     ' The match is shown by setting Text; lngProfileIndex is only tested for a
                     ' non-negative value.
@@ -423,7 +423,7 @@ L1:
                 End If
             Else
                 ' Only reached for a non-blank name that is not in the list.
-                MsgBox("The Profile " & AppHelpers.Quotes(strProfileName) & " was not found.", MsgBoxStyle.Exclamation Or vbOKOnly, GStr_MsgCap)
+                MsgBox("The Profile " & mGlob.Quotes(strProfileName) & " was not found.", MsgBoxStyle.Exclamation Or vbOKOnly, GStr_MsgCap)
             End If
         End If
 L0:
@@ -497,10 +497,10 @@ L1:
         strReportHostInputTableName = "[" & ADConnectionManager.GetSQLTablesName & strSingleSQLTableName & "tblReportHostInputSettings]"
 
         ' ** Get desired option
-        strCriteria = " WHERE [Report Name] = " & AppHelpers.Quotes(strReportName)
+        strCriteria = " WHERE [Report Name] = " & mGlob.Quotes(strReportName)
         ' Without a task name, any row for the report can match, whatever its task.
-        If Not AppHelpers.ISEmpty(strTaskName) = True Then
-            strCriteria = strCriteria & " And [TaskName] = " & AppHelpers.Quotes(strTaskName)
+        If Not mGlob.ISEmpty(strTaskName) = True Then
+            strCriteria = strCriteria & " And [TaskName] = " & mGlob.Quotes(strTaskName)
         End If
 
         ' ** Only for Access database

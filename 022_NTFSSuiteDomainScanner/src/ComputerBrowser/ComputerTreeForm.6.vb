@@ -38,7 +38,7 @@ Partial Friend Class ComputerTreeForm
         ' inside the brackets.
         Dim sourcetable As String = "[" & ADConnectionManager.GetSQLTablesName + resname & "tblReportHostInputSettings]"
         Dim whereClause As String
-        whereClause = " WHERE [Report Name] = " & AppHelpers.Quotes(strReportName)
+        whereClause = " WHERE [Report Name] = " & mGlob.Quotes(strReportName)
 
         If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             cn = CreateObject("ADODB.Connection")
@@ -151,14 +151,14 @@ errhandler:
         End If
 
         Dim whereClause As String
-        whereClause = " where [Domain Name] = " & AppHelpers.Quotes(strDomainName)
+        whereClause = " where [Domain Name] = " & mGlob.Quotes(strDomainName)
         ' The task and report filters are added only when a value is given. Leaving one out
         ' matches any task or report for the domain, and the first row found wins.
-        If Not AppHelpers.ISEmpty(strTaskName) Then
-            whereClause = whereClause & " And [TaskName] = " & AppHelpers.Quotes(strTaskName)
+        If Not mGlob.ISEmpty(strTaskName) Then
+            whereClause = whereClause & " And [TaskName] = " & mGlob.Quotes(strTaskName)
         End If
-        If Not AppHelpers.ISEmpty(strReport) Then
-            whereClause = whereClause & " And [Report Name] = " & AppHelpers.Quotes(strReport)
+        If Not mGlob.ISEmpty(strReport) Then
+            whereClause = whereClause & " And [Report Name] = " & mGlob.Quotes(strReport)
         End If
 
         If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then

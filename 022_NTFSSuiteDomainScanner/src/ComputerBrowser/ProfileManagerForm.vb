@@ -104,7 +104,7 @@ Friend Class ProfileManagerForm
 
             End If
             profileType = ScanProfile.ScanProfileTypeEnum.spTypeUnknown
-            If Not AppHelpers.ISEmpty(selectedProfile) Then
+            If Not mGlob.ISEmpty(selectedProfile) Then
                 ' This is set before the type lookup, so the caller sees Apply even when
                 ' GetProfileType fails and nothing is applied.
                 mProfileObject.DialogResult = ScanProfile.ScanProfileDialogResultEnum.spDialogResultApply
@@ -129,7 +129,7 @@ ExitHandler:
 ' Errors are logged only when a log file name was set. An error raised before closeForm is set
 ' leaves the form open.
 ErrorHandler:
-        If Not AppHelpers.ISEmpty(mErrorLogFileName) Then
+        If Not mGlob.ISEmpty(mErrorLogFileName) Then
             AppHelpers.WriteToLogFile(mErrorLogFileName, Err.Number, Err.Description, "frmScanProfileMgr", "cmdApply_Click", Nothing)
         End If
         Resume ExitHandler
@@ -144,7 +144,7 @@ ErrorHandler:
         If lstProfiles.Items.Count > 0 AndAlso lstProfiles.SelectedIndex <> -1 Then
             Dim selectedProfile As String
             selectedProfile = VB6.GetItemString(lstProfiles, lstProfiles.SelectedIndex)
-            If MsgBox("Do you want to delete profile " & AppHelpers.Quotes(selectedProfile) & "?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "Scan Profile (Computers)") = MsgBoxResult.Yes Then
+            If MsgBox("Do you want to delete profile " & mGlob.Quotes(selectedProfile) & "?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "Scan Profile (Computers)") = MsgBoxResult.Yes Then
                 If mProfileObject.DeleteProfile(selectedProfile) Then
                     ' CShort overflows above 32767 entries; the error handler then logs it and the
                     ' entry stays in the list.
@@ -175,7 +175,7 @@ ErrorHandler:
 ExitHandler:
         Exit Sub
 ErrorHandler:
-        If Not AppHelpers.ISEmpty(mErrorLogFileName) Then
+        If Not mGlob.ISEmpty(mErrorLogFileName) Then
             AppHelpers.WriteToLogFile(mErrorLogFileName, Err.Number, Err.Description, "frmScanProfileMgr", "cmdDelete_Click", Nothing)
         End If
         Resume ExitHandler
@@ -209,7 +209,7 @@ ErrorHandler:
 ExitHandler:
         Exit Sub
 ErrorHandler:
-        If Not AppHelpers.ISEmpty(mErrorLogFileName) Then
+        If Not mGlob.ISEmpty(mErrorLogFileName) Then
             AppHelpers.WriteToLogFile(mErrorLogFileName, Err.Number, Err.Description, "frmScanProfileMgr", "cmdEdit_Click", Nothing)
         End If
         Resume ExitHandler
@@ -397,7 +397,7 @@ ExitHandler:
         End If
         Exit Function
 ErrorHandler:
-        If Not AppHelpers.ISEmpty(mErrorLogFileName) Then
+        If Not mGlob.ISEmpty(mErrorLogFileName) Then
             AppHelpers.WriteToLogFile(mErrorLogFileName, Err.Number, Err.Description, "frmScanProfileMgr", "LoadProfiles", Nothing)
         End If
         loaded = False
@@ -524,7 +524,7 @@ ErrorHandler:
         Dim objConnectionComputerSavedProfileDetail As SqlConnection = Nothing
         blnIsConnectioncmConnectDialogSQL = False
         Try
-            blnIsConnectioncmConnectDialogSQL = AppHelpers.OpenSQLConnection(objConnectionComputerSavedProfileDetail, ADConnectionManager.GetSQLDBName(), Nothing)
+            blnIsConnectioncmConnectDialogSQL = mGlob.OpenSQLConnection(objConnectionComputerSavedProfileDetail, ADConnectionManager.GetSQLDBName())
             If IsNothing(dtComputerSavedProfileDetail) = False AndAlso dtComputerSavedProfileDetail.Rows.Count > 0 Then
                 ' No column mappings are set, so SqlBulkCopy matches DataTable columns to the
                 ' destination table by position. The column order above has to follow the
@@ -538,7 +538,7 @@ ErrorHandler:
                     bulkCopy.WriteToServer(dtComputerSavedProfileDetail)
                 End Using
             End If
-            AppHelpers.CloseSQLConnection(objConnectionComputerSavedProfileDetail, False, Nothing)
+            mGlob.CloseSQLConnection(objConnectionComputerSavedProfileDetail, False)
         Catch ex As Exception
             AppHelpers.WriteToLogFile(ErrorLogFileName, Err.Number, Err.Description, "frmScanProfileMgr", "CopyToComputerSavedProfileDetails", Nothing)
         Finally
@@ -630,7 +630,7 @@ ErrorHandler:
         Dim objConnectionComputerSavedProfile As SqlConnection = Nothing
         blnIsConnectioncmConnectDialogSQL = False
         Try
-            blnIsConnectioncmConnectDialogSQL = AppHelpers.OpenSQLConnection(objConnectionComputerSavedProfile, ADConnectionManager.GetSQLDBName(), Nothing)
+            blnIsConnectioncmConnectDialogSQL = mGlob.OpenSQLConnection(objConnectionComputerSavedProfile, ADConnectionManager.GetSQLDBName())
             If IsNothing(dtComputerSavedProfile) = False AndAlso dtComputerSavedProfile.Rows.Count > 0 Then
                 Using bulkCopy As SqlBulkCopy = New SqlBulkCopy(objConnectionComputerSavedProfile)
                     bulkCopy.DestinationTableName = "[dbo].[" & ADConnectionManager.GetSQLTablesName() & "SCPRCOMPtblSavedProfiles]"
@@ -638,7 +638,7 @@ ErrorHandler:
                     bulkCopy.WriteToServer(dtComputerSavedProfile)
                 End Using
             End If
-            AppHelpers.CloseSQLConnection(objConnectionComputerSavedProfile, False, Nothing)
+            mGlob.CloseSQLConnection(objConnectionComputerSavedProfile, False)
         Catch ex As Exception
             AppHelpers.WriteToLogFile(ErrorLogFileName, Err.Number, Err.Description, "frmScanProfileMgr", "CopyToComputerSavedProfiles", Nothing)
         Finally

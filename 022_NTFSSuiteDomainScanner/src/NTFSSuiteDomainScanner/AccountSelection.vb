@@ -199,7 +199,7 @@ Public Class AccountSelection
                 ' Status rows store Src as "\\" plus the server name, so the same prefix is added
                 ' here. The lookup goes to the Access file AppPath\Enumeration.ark or to the SQL
                 ' Server database named by GetSQLDBName.
-                If HasData("Select [ReportStatus] from " & arrInstanceNames & " where [Src] = " & AppHelpers.Quotes("\\" & vrServerName) & " And [ReportName] = " & AppHelpers.Quotes("Enumeration-UserGroups"), _
+                If HasData("Select [ReportStatus] from " & arrInstanceNames & " where [Src] = " & mGlob.Quotes("\\" & vrServerName) & " And [ReportName] = " & mGlob.Quotes("Enumeration-UserGroups"), _
                            IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, System.IO.Path.Combine(UserProfInfoObject.AppPath, ENUMERATION), ADConnectionManager.GetSQLDBName)) = False Then
                     intCount = CShort(intCount + 1)
                     ' The three arrays grow together, one slot per queued server, and are read
@@ -375,16 +375,16 @@ L1:
         Dim objDataSet As DataSet
         Dim objSQLDataAdapter As SqlClient.SqlDataAdapter
         If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-            If AppHelpers.ISEmpty(strFilter) Then
-                strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] = " & AppHelpers.Quotes("\\" & strServerName)
+            If mGlob.ISEmpty(strFilter) Then
+                strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] = " & mGlob.Quotes("\\" & strServerName)
             Else
-                strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] = " & AppHelpers.Quotes("\\" & strServerName) & " And [Account Type] in (" & strFilter & ") order by [Account Name]"
+                strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] = " & mGlob.Quotes("\\" & strServerName) & " And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
-            If AppHelpers.ISEmpty(strFilter) Then
-                strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[tblAllAccounts] where [ServerName] = " & AppHelpers.Quotes("\\" & strServerName)
+            If mGlob.ISEmpty(strFilter) Then
+                strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[tblAllAccounts] where [ServerName] = " & mGlob.Quotes("\\" & strServerName)
             Else
-                strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[tblAllAccounts] where [ServerName] = " & AppHelpers.Quotes("\\" & strServerName) & " And [Account Type] in (" & strFilter & ") order by [Account Name]"
+                strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[tblAllAccounts] where [ServerName] = " & mGlob.Quotes("\\" & strServerName) & " And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
         End If
         objOLEDBConnection = Nothing
@@ -403,14 +403,14 @@ L1:
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ' In SQL Server mode the query qualifies the table with strDBName, and the connection
             ' is opened with an empty database argument.
-            If AppHelpers.OpenSQLConnection(objSQLConnection, String.Empty, UserProfInfoObject.ErrorLogFileName) Then
+            If mGlob.OpenSQLConnection(objSQLConnection, String.Empty) Then
                 objSQLDataAdapter = New SqlClient.SqlDataAdapter(strQuery, objSQLConnection)
                 objDataSet = New DataSet
                 objSQLDataAdapter.Fill(objDataSet, "ResultTable")
                 objgrdview.DataSource = objDataSet.Tables("ResultTable")
                 objSQLDataAdapter = Nothing
             End If
-            AppHelpers.CloseSQLConnection(objSQLConnection, False, Nothing)
+            mGlob.CloseSQLConnection(objSQLConnection, False)
         End If
     End Sub
 
@@ -450,7 +450,7 @@ L1:
         Dim blnIsPresent As Boolean
         Dim objLvwItem As New ListViewItem
 
-        If Not AppHelpers.ISEmpty(strAccountName) Then
+        If Not mGlob.ISEmpty(strAccountName) Then
             Err.Clear()
             blnIsPresent = objListView.Items.ContainsKey(strAccountName)
             If blnIsPresent = True Then
@@ -467,7 +467,7 @@ L1:
         On Error Resume Next
         Dim blnIsPresent As Boolean
 
-        If Not AppHelpers.ISEmpty(strAccountName) Then
+        If Not mGlob.ISEmpty(strAccountName) Then
             Err.Clear()
             Dim intRowCount, intColumnCount As Integer
             Dim arrValue() As String
@@ -574,8 +574,8 @@ L1:
                     grdSelectedAccounts.ClearSelection()
                     txtSpecifyAccountName.Text = String.Empty
                 Else
-                    ShowTooltip(AppHelpers.Quotes(strAccountName) & " already exists in the list.", txtSpecifyAccountName, "Pelvera NTFS Security Management Suite", ToolTipIcon.Info)
-                    ShowTooltip(AppHelpers.Quotes(strAccountName) & " already exists in the list.", txtSpecifyAccountName, "Pelvera NTFS Security Management Suite", ToolTipIcon.Info)
+                    ShowTooltip(mGlob.Quotes(strAccountName) & " already exists in the list.", txtSpecifyAccountName, "Pelvera NTFS Security Management Suite", ToolTipIcon.Info)
+                    ShowTooltip(mGlob.Quotes(strAccountName) & " already exists in the list.", txtSpecifyAccountName, "Pelvera NTFS Security Management Suite", ToolTipIcon.Info)
                 End If
             Else
                 ShowTooltip("Enter a valid account name in Domain Name\Account Name format.", txtSpecifyAccountName, "Pelvera NTFS Security Management Suite", ToolTipIcon.Info)
@@ -780,7 +780,7 @@ L0:
         End If
         Exit Function
 L1:
-        If Not AppHelpers.ISEmpty(UserProfInfoObject.ErrorLogFileName) Then AppHelpers.WriteToLogFile(UserProfInfoObject.ErrorLogFileName, Err.Number, Err.Description, MODULE_NAME, "GetRecordCount", Nothing)
+        If Not mGlob.ISEmpty(UserProfInfoObject.ErrorLogFileName) Then AppHelpers.WriteToLogFile(UserProfInfoObject.ErrorLogFileName, Err.Number, Err.Description, MODULE_NAME, "GetRecordCount", Nothing)
         intRecCount = -1
         Resume L0
     End Function
@@ -793,7 +793,7 @@ L1:
         Dim strQuery As String = String.Empty
         Dim strTablename As String = String.Empty
         Try
-            strQuery = "[Profile Name]=" & AppHelpers.Quotes(strProfileName)
+            strQuery = "[Profile Name]=" & mGlob.Quotes(strProfileName)
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 strTablename = "[tblUserSavedProfiles]"
             Else

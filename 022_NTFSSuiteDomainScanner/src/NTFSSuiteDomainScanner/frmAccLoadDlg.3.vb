@@ -20,7 +20,7 @@ Partial Public Class frmAccLoadDlg
             Dim Shift As Short = eventArgs.KeyData \ &H10000
             ' The click handler reads this field before doing anything, so it has to be set before
             ' the forwarded click on the next lines.
-            KeyboardInputIgnored = ComputerBrowser.AppHelpers.IgnoreKeyboardInputForNodeSelection(KeyCode)
+            KeyboardInputIgnored = mGlob.IgnoreKeyboardInputForNodeSelection(KeyCode)
             If Not KeyboardInputIgnored Then
                 KeyCode = 0
                 ' Checked is flipped only while the click handler runs, so that handler's leaf and

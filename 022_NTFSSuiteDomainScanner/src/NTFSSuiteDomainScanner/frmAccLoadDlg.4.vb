@@ -19,10 +19,10 @@ Partial Public Class frmAccLoadDlg
         objRecordset = Nothing
         If ADConnectionManager.BackEndDatabase = 0 Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & _
-            AppHelpers.Quotes("\\" & strServerName)
+            mGlob.Quotes("\\" & strServerName)
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & _
-                "EnumerationtblDCAllAccounts] where [ServerName] = " & AppHelpers.Quotes("\\" & strServerName)
+                "EnumerationtblDCAllAccounts] where [ServerName] = " & mGlob.Quotes("\\" & strServerName)
         End If
         If ADConnectionManager.BackEndDatabase = 0 Then
             objConnection = CreateObject("ADODB.Connection")
@@ -76,10 +76,10 @@ Partial Public Class frmAccLoadDlg
         objRecordset = Nothing
         If ADConnectionManager.BackEndDatabase = 0 Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & _
-            AppHelpers.Quotes("\\" & ServerName)
+            mGlob.Quotes("\\" & ServerName)
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & _
-                "EnumerationtblAllAccounts] where [ServerName]= " & AppHelpers.Quotes("\\" & ServerName)
+                "EnumerationtblAllAccounts] where [ServerName]= " & mGlob.Quotes("\\" & ServerName)
         End If
 
 
@@ -147,7 +147,7 @@ Partial Public Class frmAccLoadDlg
             End If
             AppHelpers.CloseOLEDBConnection(Mcon)
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            If AppHelpers.OpenSQLConnection(sqlCon, "", Nothing) Then
+            If mGlob.OpenSQLConnection(sqlCon, "") Then
                 sqlAdapter = New SqlDataAdapter(strQuery, sqlCon)
                 dsResult = New DataSet()
                 sqlAdapter.Fill(dsResult, "ResultTable")
@@ -158,7 +158,7 @@ Partial Public Class frmAccLoadDlg
                 objgrdview.DataSource = dsResult.Tables("ResultTable")
                 sqlAdapter = Nothing
             End If
-            AppHelpers.CloseSQLConnection(sqlCon, False, Nothing)
+            mGlob.CloseSQLConnection(sqlCon, False)
         End If
     End Sub
     Private Sub HandleUnused(sender As Object, e As EventArgs)

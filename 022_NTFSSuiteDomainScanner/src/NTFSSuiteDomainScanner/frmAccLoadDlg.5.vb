@@ -150,7 +150,7 @@ Partial Public Class frmAccLoadDlg
         ATTreeView.Refresh()
         ' Painting of the whole form stays frozen until LockWindowUpdate(0) at the end, so the
         ' tree can be filled without redrawing after each node.
-        Call AppHelpers.LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
+        Call mGlob.LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
         mGlob.Processing = True
         ' Existing nodes are cleared only when AB_Forced is set.
         If AB_Forced Then
@@ -176,7 +176,7 @@ Partial Public Class frmAccLoadDlg
         End If
         ' Processing is True only while the tree is being filled.
         mGlob.Processing = False
-        Call AppHelpers.LockWindowUpdate(0)
+        Call mGlob.LockWindowUpdate(0)
         Cursor.Current = Cursors.Default
     End Sub
 End Class

@@ -337,7 +337,7 @@ Public Class frmUserProfiles
         Dim conSQL As SqlConnection = Nothing
         Dim blnRetVal As Boolean = False
         Try
-            blnRetVal = AppHelpers.OpenSQLConnection(conSQL, Me.UserProfileInfoObject.DatabasePath)
+            blnRetVal = mGlob.OpenSQLConnection(conSQL, Me.UserProfileInfoObject.DatabasePath)
 
             If Not IsNothing(dtLoadUserGroupSchedules) Then
                 If dtLoadUserGroupSchedules.Rows.Count > 0 Then
@@ -356,7 +356,7 @@ Public Class frmUserProfiles
                 End If
             End If
 
-            AppHelpers.CloseSQLConnection(conSQL)
+            mGlob.CloseSQLConnection(conSQL)
         Catch ex As Exception
             AppHelpers.WriteToLogFile(Me.UserProfileInfoObject.ErrorLogFileName, Err.Number, Err.Description, MODULE_NAME, "CopyToUserSavedProfileDetails")
         Finally
@@ -456,7 +456,7 @@ Public Class frmUserProfiles
         Dim conSQL As SqlConnection = Nothing
         Dim blnRetVal As Boolean = False
         Try
-            blnRetVal = AppHelpers.OpenSQLConnection(conSQL, Me.UserProfileInfoObject.DatabasePath)
+            blnRetVal = mGlob.OpenSQLConnection(conSQL, Me.UserProfileInfoObject.DatabasePath)
 
             If Not IsNothing(dtLoadUserGroupSchedules) Then
                 If dtLoadUserGroupSchedules.Rows.Count > 0 Then
@@ -469,7 +469,7 @@ Public Class frmUserProfiles
                 End If
             End If
 
-            AppHelpers.CloseSQLConnection(conSQL)
+            mGlob.CloseSQLConnection(conSQL)
         Catch ex As Exception
             AppHelpers.WriteToLogFile(Me.UserProfileInfoObject.ErrorLogFileName, Err.Number, Err.Description, MODULE_NAME, "CopyToUserSavedProfiles")
         Finally
@@ -593,8 +593,8 @@ Public Class frmUserProfiles
 
             ' Detail rows are deleted before the profile row. Option 128 is ADO's
             ' adExecuteNoRecords, so no recordset is built for either DELETE.
-            conDB.Execute("DELETE FROM " & strTableName & " WHERE [Profile Name] = " & AppHelpers.Quotes(strProfileName), , CShort(128))
-            conDB.Execute("DELETE FROM " & strTableName1 & " WHERE [Profile Name] = " & AppHelpers.Quotes(strProfileName), , CShort(128))
+            conDB.Execute("DELETE FROM " & strTableName & " WHERE [Profile Name] = " & mGlob.Quotes(strProfileName), , CShort(128))
+            conDB.Execute("DELETE FROM " & strTableName1 & " WHERE [Profile Name] = " & mGlob.Quotes(strProfileName), , CShort(128))
 
             If ADConnectionManager.BackEndDatabase = 0 Then
                 mGlob.CloseConnection(conDB)
@@ -622,7 +622,7 @@ ExitandClose:
         End If
         Exit Function
 ErrorHandler:
-        If Not AppHelpers.ISEmpty(strErrorLogFile) Then
+        If Not mGlob.ISEmpty(strErrorLogFile) Then
             AppHelpers.WriteToLogFile(strErrorLogFile, Err.Number, Err.Description, MODULE_NAME, "SaveProfileInDB")
         End If
         blnRetVal = False
