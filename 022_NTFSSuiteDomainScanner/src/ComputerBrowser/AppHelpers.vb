@@ -58,5 +58,16 @@ Public Module AppHelpers
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Shows a balloon with a title and icon over the control, as the profile dialogs use for
+    ''' input they refuse.
+    ''' </summary>
+    Public Sub ShowBaloonTooltip(ByVal objToolTip As ToolTip, ByVal strText As String, ByVal objControl As Control, ByVal strTitle As String, ByVal objIcon As ToolTipIcon)
+        objToolTip.IsBalloon = True
+        objToolTip.ToolTipTitle = strTitle
+        objToolTip.ToolTipIcon = objIcon
+        objToolTip.Show(strText, objControl, objControl.Width \ 2, objControl.Height \ 2, 3000)
+    End Sub
+
 End Module
 End Namespace

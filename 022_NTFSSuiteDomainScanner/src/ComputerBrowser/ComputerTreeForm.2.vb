@@ -34,7 +34,7 @@ Partial Friend Class ComputerTreeForm
                 StrDomainName = AStr_DomainName
             End If
 
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess Then
 
                 ' Only the Jet path creates the ADO objects here. The SQL Server helper receives
                 ' ConnLocal still set to Nothing.
@@ -46,7 +46,7 @@ Partial Friend Class ComputerTreeForm
             End If
             If blnopenconnection Then
 
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess Then
                     ' Single quotes are doubled so the name stays one SQL literal, e.g. O'Neil
                     ' becomes 'O''Neil'. Where() is appended as is, after the closing quote.
                     blnValid = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordSet(rslocal, "Select distinct * from tblADServers" & " where [Domain Name]='" & Replace(StrDomainName, "'", "''") & "'" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.Where(), ConnLocal, NTFSSecurityManagementSuiteCommon.mGlob.CursorTypeEnum.adOpenForwardOnly, NTFSSecurityManagementSuiteCommon.mGlob.LockTypeEnum.adLockReadOnly, NTFSSecurityManagementSuiteCommon.mGlob.CursorLocationEnum.adUseClient)
@@ -284,7 +284,7 @@ Partial Friend Class ComputerTreeForm
 
                 ' The recordset is closed only when the connection opened. The close helper must
                 ' match the back end that opened it.
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess Then
                     NTFSSecurityManagementSuiteCommon.mGlob.CloseRecordset(rslocal, True)
                 Else
                     NTFSSecurityManagementSuiteCommon.mGlob.CloseRecordsetEx(rslocal)
@@ -293,7 +293,7 @@ Partial Friend Class ComputerTreeForm
 
             ' Closing is attempted even when opening failed, so ConnLocal may still be Nothing
             ' here.
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess Then
                 NTFSSecurityManagementSuiteCommon.mGlob.CloseConnection(ConnLocal)
             Else
                 NTFSSecurityManagementSuiteCommon.mGlob.CloseDBConnectionEx(ConnLocal)

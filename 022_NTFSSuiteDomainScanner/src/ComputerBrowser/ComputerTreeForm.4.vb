@@ -274,7 +274,7 @@ Err_Sub:
 
         ''' <summary>
         ''' Deletes the stored host-input setting for the report (and task), then writes a new one
-        ''' only for WithScanProfile.
+        ''' only for HostInputOptionFromScanProfile.
         ''' </summary>
         Public Sub SaveReportHostInputOption(ByRef strReportName As String, ByRef strTaskName As String, ByRef blnFromSchedule As Boolean, ByRef ReportHostInputOption As mVariables.ReportHostInputOptionEnum, ByRef strProfileName As String, ByRef ScanProfileType As mVariables.ScanProfileTypeEnum)
             Dim strTableName As String
@@ -324,7 +324,7 @@ Err_Sub:
 
             End If
             ' For any other option, the row deleted above is not replaced.
-            If ReportHostInputOption = mVariables.ReportHostInputOptionEnum.WithScanProfile Then
+            If ReportHostInputOption = mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                 SetReportHostInputOption(strReportName, strTaskName, blnFromSchedule, ReportHostInputOption, strProfileName, ScanProfileType)
             End If
         End Sub

@@ -127,7 +127,7 @@ L1:
     End Sub
     ''' <summary>
     ''' Stored options are removed for every option value, but a new row is written only for
-    ''' UseScanProfile. Any other option leaves no stored row. For search reports the delete matches
+    ''' HostInputOptionFromScanProfile. Any other option leaves no stored row. For search reports the delete matches
     ''' TaskName in the TempScheduleInfo store instead of Report Name in Reports.
     ''' </summary>
     Public Sub SavePermissionReportHostInputOption(ByRef strReportName As String, ByRef ReportHostInputOption As ReportHostInputOptionEnum, ByRef strProfileName As String, ByRef ScanProfileType As ScanProfileTypeEnum, ByVal Stepno As Integer, Optional ByVal IsSearchReport As Boolean = False, Optional ByVal strSearchReportName As String = Nothing)
@@ -173,7 +173,7 @@ L1:
 
         ' BugID:688
 
-        If ReportHostInputOption = ReportHostInputOptionEnum.UseScanProfile Then
+        If ReportHostInputOption = ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
 
             ' ** Set the selected option for report
             ' BugId:688
@@ -454,7 +454,7 @@ L1:
     End Function
     ''' <summary>
     ''' Returns the stored host-input option for a report, with task name and store chosen as in
-    ''' SetReportHostInputOption. When nothing is found, the result is PerformDynamicLookup with the
+    ''' SetReportHostInputOption. When nothing is found, the result is HostInputOptionFromNetwork with the
     ''' profile outputs left at their defaults.
     ''' </summary>
     Public Function GetReportHostInputOption(ByVal strReportName As String, ByVal strTaskName As String, ByVal blnFromSchedule As Boolean, ByRef strProfileName As String, ByRef ProfileType As ScanProfileTypeEnum) As Short
@@ -474,7 +474,7 @@ L1:
         ' The outputs are reset first, so a missing row or a failed read still leaves defined
         ' values in the caller's variables.
         strProfileName = Nothing
-        ProfileType = ScanProfileTypeEnum.malt_PermissionScanProfile
+        ProfileType = ScanProfileTypeEnum.spTypeUnknown
 
         ' ** Get scheduled table for all database
 
@@ -523,7 +523,7 @@ L1:
 
         ' Set after the connection attempt. An error raised before this line resumes at L0 with
         ' iReportHostInputOption still 0.
-        iReportHostInputOption = ReportHostInputOptionEnum.PerformDynamicLookup
+        iReportHostInputOption = ReportHostInputOptionEnum.HostInputOptionFromNetwork
         If blnFound = True Then
             If blnRecOpen = True Then
                 ' Only the first matching row is read, and the query sets no order.

@@ -38,7 +38,7 @@ Partial Friend Class ComputerTreeForm
         ' Redraw stays frozen while many nodes change, and it is released at the end.
         LockWindowUpdate(Me.Handle.ToInt32)
 
-        If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ConfigSettings.DatabaseType.ADOAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             dbconn = CreateObject("ADODB.Connection")
             isOK = OpenConnection(dbconn, _dataHandler.DbName("TempScheduleInfo"))
         Else
@@ -51,7 +51,7 @@ Partial Friend Class ComputerTreeForm
 
             Sql = "Select * from " & "[" & ADConnectionManager.GetSQLTablesName & SQLDbName & "tblSchedules]" & " where " & "[STab]" & " = " & Quotes(scheduleTab)
 
-            If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ConfigSettings.DatabaseType.ADOAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rsSchlist = CreateObject("ADODB.Recordset")
                 lastTab = OpenRecordSet(rsSchlist, Sql, dbconn, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic, CursorLocationEnum.adUseClient)
             Else
@@ -65,10 +65,10 @@ Partial Friend Class ComputerTreeForm
                     If isDomainScope = True Then
                         Do While rsSchlist.EOF = False
                             ' The host list is read only for domains not scanned as a whole.
-                            If GetDomainScanOption(rsSchlist("Src Name").value, scheduleTab, "", True) = ADConnectionManager.GlobalScanOptions.ASDomainScanned Then
+                            If GetDomainScanOption(rsSchlist("Src Name").value, scheduleTab, "", True) = mVariables.ScanOptionEnum.SCAN_OPTION_ALL Then
                                 SelectDomainNode(rsSchlist("Src Name").value, True)
                             Else
-                                If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ConfigSettings.DatabaseType.ADOAccess Then
+                                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                     hostNames = CreateObject("ADODB.Recordset")
                                     ' The Access query names the table without the SQL prefix.
                                     isHostOK = OpenRecordSet(hostNames, "Select [Domain Name], [Host Name] from tblDomainSummaryHostsList where [Domain Name] = " & Quotes(rsSchlist("Src Name").value), dbconn, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient)
@@ -100,7 +100,7 @@ Partial Friend Class ComputerTreeForm
                                     Loop
 
                                     ' Each backend closes its recordsets with its own helper.
-                                    If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ConfigSettings.DatabaseType.ADOAccess Then
+                                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                         CloseRecordset(hostNames, True)
                                     Else
                                         CloseRecordsetEx(hostNames)
@@ -162,7 +162,7 @@ Partial Friend Class ComputerTreeForm
         Cursor.Current = Cursors.WaitCursor
         LockWindowUpdate(Me.Handle.ToInt32)
 
-        If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ConfigSettings.DatabaseType.ADOAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             dbconn = CreateObject("ADODB.Connection")
             isOK = OpenConnection(dbconn, _dataHandler.DbName("TempScheduleInfo"))
         Else
@@ -174,7 +174,7 @@ Partial Friend Class ComputerTreeForm
 
             Sql = "Select * from " & "[" & ADConnectionManager.GetSQLTablesName & SQLDbName & "tblSchedules]" & " where " & "[STab]" & " = " & Quotes(scheduleTab)
 
-            If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ConfigSettings.DatabaseType.ADOAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rsSchlist = CreateObject("ADODB.Recordset")
                 lastTab = OpenRecordSet(rsSchlist, Sql, dbconn, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic, CursorLocationEnum.adUseClient)
             Else
@@ -218,7 +218,7 @@ Partial Friend Class ComputerTreeForm
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ConfigSettings.DatabaseType.ADOAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(rsSchlist, True)
                 Else
                     CloseRecordsetEx(rsSchlist)
@@ -228,7 +228,7 @@ Partial Friend Class ComputerTreeForm
             End If
 
             ' The SQL connection is closed with the helper that matches OpenDBConnectionEx.
-            If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ConfigSettings.DatabaseType.ADOAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(dbconn)
             Else
                 CloseDBConnectionEx(dbconn)

@@ -24,7 +24,7 @@ Friend Class ProfileManagerForm
     Private mProfileObject As NTFSSuiteDomainScanner.ScanProfile
     Private mErrorLogFileName, mAppPath As String
     Private mActivated As Boolean
-    Private mDialogStyle As NTFSSuiteDomainScanner.ScanProfile.ScanProfileDialogStyleEnum
+    Private mDialogStyle As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogStyleEnum
     Private mFlags As Int32
     ''' <summary>
     ''' mShowingPlaceholder is True while the only entry is the placeholder at index 0; code that
@@ -41,11 +41,11 @@ Friend Class ProfileManagerForm
             mFlags = Value
         End Set
     End Property
-    Public Property [DialogStyle]() As NTFSSuiteDomainScanner.ScanProfile.ScanProfileDialogStyleEnum
+    Public Property [DialogStyle]() As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogStyleEnum
         Get
             Return mDialogStyle
         End Get
-        Set(ByVal value As NTFSSuiteDomainScanner.ScanProfile.ScanProfileDialogStyleEnum)
+        Set(ByVal value As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogStyleEnum)
 
             mDialogStyle = value
         End Set
@@ -92,7 +92,7 @@ Friend Class ProfileManagerForm
         closeForm = False
         If lstProfiles.SelectedIndex >= 0 Then
             Dim selectedProfile As String
-            Dim profileType As ScanProfile.ScanProfileTypeEnum
+            Dim profileType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum
             selectedProfile = VB6.GetItemString(lstProfiles, lstProfiles.SelectedIndex)
             ' Only an item data of -1 is passed to ApplyProfile as not dirty. LoadProfiles stores
             ' 0, New stores 1 and Edit stores 1 or 0, so every entry added by this form is applied
@@ -103,13 +103,13 @@ Friend Class ProfileManagerForm
                 isDirty = False
 
             End If
-            profileType = ScanProfile.ScanProfileTypeEnum.spTypeUnknown
+            profileType = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown
             If Not mGlob.ISEmpty(selectedProfile) Then
                 ' This is set before the type lookup, so the caller sees Apply even when
                 ' GetProfileType fails and nothing is applied.
-                mProfileObject.DialogResult = ScanProfile.ScanProfileDialogResultEnum.spDialogResultApply
+                mProfileObject.DialogResult = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogResultEnum.spDialogResultApply
                 If mProfileObject.GetProfileType(selectedProfile, profileType) Then
-                    If profileType = ScanProfile.ScanProfileTypeEnum.spTypeGenericOSFilterWithDomains Or profileType = ScanProfile.ScanProfileTypeEnum.spTypeGenericOSFilterWithoutDomains Then
+                    If profileType = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeGenericOSFilterWithDomains Or profileType = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeGenericOSFilterWithoutDomains Then
                         ' The mask is filled only for the two generic OS filter types; for any
                         ' other type ApplyProfile receives 0.
                         mProfileObject.GetProfileOSTypes(selectedProfile, osTypeMask)
@@ -135,7 +135,7 @@ ErrorHandler:
         Resume ExitHandler
     End Sub
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
-        mProfileObject.DialogResult = ScanProfile.ScanProfileDialogResultEnum.spDialogResultCancel
+        mProfileObject.DialogResult = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogResultEnum.spDialogResultCancel
         Me.Close()
     End Sub
     Private Sub cmdDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDelete.Click
@@ -190,7 +190,7 @@ ErrorHandler:
             selectedProfile = VB6.GetItemString(lstProfiles, lstProfiles.SelectedIndex)
             frmDetails = New ProfileEditorDialog
             With frmDetails
-                .creationDisposition = ScanProfile.ScanProfileCreationDispositionEnum.spDispositionEditExisting
+                .creationDisposition = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileCreationDispositionEnum.spDispositionEditExisting
                 .AppPath = AppPath
                 .ProfileName = selectedProfile
                 .ErrorLogFileName = ErrorLogFileName
@@ -226,7 +226,7 @@ ErrorHandler:
         frmDetails = New ProfileEditorDialog
         With frmDetails
             .AppPath = AppPath
-            .creationDisposition = ScanProfile.ScanProfileCreationDispositionEnum.spDispositionCreateNew
+            .creationDisposition = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileCreationDispositionEnum.spDispositionCreateNew
             .ErrorLogFileName = mErrorLogFileName
             .ProfileObject = ProfileObject
             .Flags = Flags
@@ -236,7 +236,7 @@ ErrorHandler:
         Me.Refresh()
         ' An entry is added only when the shared profile object reports Apply after the editor
         ' closes.
-        If mProfileObject.DialogResult = ScanProfile.ScanProfileDialogResultEnum.spDialogResultApply Then
+        If mProfileObject.DialogResult = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogResultEnum.spDialogResultApply Then
             If mProfileObject.GetProfileName(newProfileName) Then
                 ' The placeholder has to go first; otherwise it would stay in the list beside the
                 ' new profile.
@@ -305,13 +305,13 @@ ErrorHandler:
         ' DialogStyle is read only here, so it must be set before the form loads. The Close style
         ' hides Apply, leaving the button captioned Close as the only way out.
         Select Case mDialogStyle
-            Case ScanProfile.ScanProfileDialogStyleEnum.spDialogStyleApplyCancel
+            Case NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogStyleEnum.spDialogStyleApplyCancel
                 cmdApply.Text = ApplyCaption
                 cmdCancel.Text = "&Cancel"
-            Case ScanProfile.ScanProfileDialogStyleEnum.spDialogStyleOKCancel
+            Case NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogStyleEnum.spDialogStyleOKCancel
                 cmdApply.Text = "&OK"
                 cmdCancel.Text = "&Cancel"
-            Case ScanProfile.ScanProfileDialogStyleEnum.spDialogStyleClose
+            Case NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogStyleEnum.spDialogStyleClose
                 cmdCancel.Text = "&Close"
                 cmdApply.Visible = False
             Case Else

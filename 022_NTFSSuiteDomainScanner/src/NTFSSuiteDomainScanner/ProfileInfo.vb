@@ -6,7 +6,7 @@ Namespace NTFSSuiteDomainScanner
 <System.Runtime.InteropServices.ProgId("ProfileInfo_NET.ProfileInfo")> Public Class ProfileInfo
 
     Private strProfileName As String
-    Private eProfileType As ScanProfile.ScanProfileTypeEnum
+    Private eProfileType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum
     Private lngHandle As Integer
     Private bolIsDirty As Boolean
 
@@ -19,11 +19,11 @@ Namespace NTFSSuiteDomainScanner
         End Set
     End Property
 
-    Public Property ProfileType() As ScanProfile.ScanProfileTypeEnum
+    Public Property ProfileType() As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum
         Get
             ProfileType = eProfileType
         End Get
-        Set(ByVal Value As ScanProfile.ScanProfileTypeEnum)
+        Set(ByVal Value As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum)
             eProfileType = Value
         End Set
     End Property

@@ -195,7 +195,7 @@ Partial Public Class frmAccLoadDlg
             Dim Shift As Short = [as].KeyData \ &H10000
             ' The result is stored in the field because ToggleNodeChecked tests it and exits while
             ' it is True.
-            KeyboardInputIgnored = mGlob.IgnoreKeyboardInputForNodeSelection(KeyCode)
+            KeyboardInputIgnored = NTFSSecurityManagementSuiteCommon.mGlob.IgnoreKeyboardInputForNodeSelection(KeyCode)
             If KeyboardInputIgnored = True Then
                 Exit Sub
             Else

@@ -34,7 +34,7 @@ Partial Public Class frmAccLoadDlg
                 NTFSSecurityManagementSuiteCommon.mGlob.GetEnumSettings()
                 ' The saved mode sets the radio buttons only on the first visit. After that, the
                 ' user's choice on the form is kept.
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = NTFSSecurityManagementSuiteCommon.mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                     Me.optNetBrowser.Checked = True
                 Else
                     Me.chkADDomainControllers.Checked = NTFSSecurityManagementSuiteCommon.ADConnectionManager.IsADDomainControllers

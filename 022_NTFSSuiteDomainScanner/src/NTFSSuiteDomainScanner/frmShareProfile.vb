@@ -269,21 +269,12 @@ Err_Handler:
                     colInfo.Add(objShareFolder, LCase(strAccountName))
                     objShareFolder = Nothing
                     Dim strSharePath As String = ""
-                    ' Rows are added through Invoke when called off the UI thread. The lambda uses
-                    ' the copies in grdShareList and strSharePath because Visual Basic does not
-                    ' let a lambda use a ByRef parameter.
+                    ' Rows are added through Invoke when called off the UI thread, from the copies
+                    ' in grdShareList and strSharePath.
                     If ListView.InvokeRequired = True Then
                         grdShareList = ListView
                         strSharePath = strAccountName
-                        ListView.Invoke(New MethodInvoker(Sub()
-                                                              itmAddRow = grdShareList.Rows.Add()
-                                                              grdShareList.Rows(itmAddRow).Cells(0).Value = strSharePath
-                                                              grdShareList.Rows(itmAddRow).Cells(1).Value = "Remove"
-                                                              grdShareList.Rows(itmAddRow).Cells(1).Style.ForeColor = System.Drawing.Color.Blue
-                                                              grdShareList.Rows(itmAddRow).Cells(1).Style.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Underline)
-                                                              grdShareList.Rows(itmAddRow).Tag = strDomainName
-                                                              grdShareList.ClearSelection()
-                                                          End Sub))
+                        ListView.Invoke(New Action(Of DataGridView, String, String)(AddressOf AddShareRow), grdShareList, strSharePath, strDomainName)
                     Else
                         itmAddRow = ListView.Rows.Add()
                         ListView.Rows(itmAddRow).Cells(0).Value = strAccountName
@@ -297,6 +288,19 @@ Err_Handler:
 
             End If
         End If
+    End Sub
+
+    ''' <summary>
+    ''' The row AddCollectedSharedFolderToListview adds on the grid's own thread.
+    ''' </summary>
+    Private Sub AddShareRow(ByVal grdShareList As DataGridView, ByVal strSharePath As String, ByVal strDomainName As String)
+        Dim itmAddRow As Integer = grdShareList.Rows.Add()
+        grdShareList.Rows(itmAddRow).Cells(0).Value = strSharePath
+        grdShareList.Rows(itmAddRow).Cells(1).Value = "Remove"
+        grdShareList.Rows(itmAddRow).Cells(1).Style.ForeColor = System.Drawing.Color.Blue
+        grdShareList.Rows(itmAddRow).Cells(1).Style.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Underline)
+        grdShareList.Rows(itmAddRow).Tag = strDomainName
+        grdShareList.ClearSelection()
     End Sub
     ''' <summary>
     ''' Counts overlapping occurrences, because each search restarts one character after the
@@ -314,7 +318,8 @@ Err_Handler:
     ''' <summary>
     ''' On OK, the checked shares come from the enterprise tree when SelectedButtonIndex is 0 and
     ''' from the scan-profile tree otherwise. mGlob.IsInputAlreadyGiven is set for the whole
-    ''' application and not reset here.
+    ''' application and not reset here. The picker is the host program's "Select Shares" form,
+    ''' created by its full name.
     ''' </summary>
     Private Sub AddServer_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles AddServer.Click
         On Error Resume Next
@@ -326,11 +331,11 @@ Err_Handler:
         objInfo.EnableApplyToOption = False
         objInfo.OperationMode = True
         objInfo.ReportName = "Report277"
-        objInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PowerExportFolder
+        objInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
         objInfo.IsSearchReport = True
         objInfo.EnumObjectType = 1
 
-        Dim objSearchReportSort As New ComputerTreeForm
+        Dim objSearchReportSort As Object = CreateObject("NtfsSecurityReports.EnterpriseShareForm")
         objSearchReportSort.gobjReportInfo = objInfo
 
         dlgResult = Nothing
@@ -1100,7 +1105,7 @@ L1:
         On Error Resume Next
         Dim AStr_UserName As String = String.Empty
         Dim AStr_Pwd As String = String.Empty
-        Dim objAccountSelection As frmAccountSelection = Nothing
+        Dim objAccountSelection As Object = Nothing
         Dim objDomain As NTFSAuditorManager.Domain = Nothing
         Dim dlgResult As DialogResult = Nothing
         Dim objconmgr As Object = Nothing
@@ -1118,7 +1123,7 @@ L1:
         objInfo.EnableApplyToOption = False
         objInfo.OperationMode = True
         objInfo.ReportName = "Report277"
-        objInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PowerExportFolder
+        objInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
         objInfo.IsSearchReport = True
         objInfo.EnumObjectType = 1
         Dim objDomInfo As New DomainSelectionDialog
@@ -1702,7 +1707,7 @@ L1:
         Dim objShareMJCVProfile As New ShareProfile
         Try
             With objShareMJCVProfile
-                .AppPath = CurrentPath()
+                .AppPath = CurrentPath("", False)
                 .ErrorLogFileName = CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
             End With
             If objShareMJCVProfile.GetProfileDetails(ProfileName, dctShareAccount) = True Then
