@@ -140,7 +140,7 @@ Public Class ProcessingDialog
     Private Sub objProgressDlg_OnCancelClicked() Handles objProgressDlg.OnCancelClicked
         If Not objProgressDlg Is Nothing Then
             RaiseEvent onReportCollectionCanceled()
-            isReportCancelled = True
+            NTFSSecurityManagementSuiteCommon.mGlob.isReportCancelled = True
             Me.SetCancel()
         End If
 

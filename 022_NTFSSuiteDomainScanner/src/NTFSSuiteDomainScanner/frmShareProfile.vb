@@ -1141,7 +1141,7 @@ L1:
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     objDataHandler.CheckDb(".")
                 ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                    objDataHandler.CheckSQLDBTables(".")
+                    CObj(objDataHandler).CheckSQLDBTables(".")
                 End If
 
                 objDomInfo = Nothing
