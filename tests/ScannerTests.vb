@@ -1,0 +1,62 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports NTFSAuditorManager
+Imports NTFSSecurityManagementSuiteCommon
+Imports NTFSSuiteDomainScanner
+Imports Xunit
+
+' 022: the share scan-profile editor typed into, imported into, saved to the local database and
+' read back through ShareProfile. A UNC path \\localhost\x is the folder /localhost/x under
+' MONO_IOMAP, so the share the test names is made there.
+Public Class ScannerTests
+
+    Private Shared Function Find(Of T As Control)(ByVal frm As Form, ByVal strName As String) As T
+        Return CType(frm.Controls.Find(strName, True)(0), T)
+    End Function
+
+    <Fact>
+    Public Sub ShareProfileTypedAndImportedIsSavedAndReadBack()
+        Dim strData As String = Path.Combine(Path.GetTempPath(), "scanner-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(strData)
+        Dim objData As New DataHandler()
+        objData.GStr_Path = strData
+        Assert.True(objData.CheckDb("SavedShareProfile"))
+
+        Dim strShare As String = "/localhost/scanner-" & Guid.NewGuid().ToString("N")
+        Directory.CreateDirectory(strShare & "/typed")
+        Directory.CreateDirectory(strShare & "/imported")
+        Dim strUnc As String = "\" & strShare.Replace("/", "\")
+        Dim strList As String = Path.Combine(strData, "paths.txt")
+        File.WriteAllText(strList, strUnc & "\imported" & vbCrLf & "not-a-unc-path" & vbCrLf)
+        Try
+            Dim objInfo As New ShareProfileInfo With {.DatabasePath = objData.DbName("SavedShareProfile"), .MDBDatabasePath = objData.DbName("SavedShareProfile"), .OperationMode = ShareProfileInfo.Modes.Create}
+            Using frm As New frmShareProfile(objInfo)
+                frm.Show()
+                Find(Of TextBox)(frm, "txtProfileName").Text = "Finance"
+                Find(Of TextBox)(frm, "txtFolderPath").Text = strUnc & "\typed"
+                Find(Of Button)(frm, "cmdAddFolder").PerformClick()
+                Assert.True(frm.ImportUNCFolderPathListFromFile(strList))
+                Find(Of Button)(frm, "cmdOK").PerformClick()
+                Assert.Equal(DialogResult.OK, frm.DialogResult)
+            End Using
+
+            Dim lstShares As New List(Of ShareDomainWrapper)
+            Dim objProfile As New ShareProfile With {.AppPath = strData}
+            Assert.True(objProfile.GetProfileDetails("Finance", lstShares))
+            Assert.Equal({strUnc & "\typed", strUnc & "\imported"}, lstShares.Select(Function(s) s.SharePath).ToArray())
+            Assert.Equal(Environment.UserDomainName.ToUpperInvariant(), lstShares(0).DomainName)
+        Finally
+            Directory.Delete(strShare, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BadUncPathIsRefused()
+        Using frm As New frmShareProfile(New ShareProfileInfo())
+            Assert.False(frm.IsValidUNCPath("\\srv"))
+            Assert.False(frm.IsValidUNCPath("\\srv\\share"))
+            Assert.True(frm.IsValidUNCPath("\\srv\share"))
+        End Using
+    End Sub
+
+End Class
