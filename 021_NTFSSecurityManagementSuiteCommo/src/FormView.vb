@@ -33,6 +33,7 @@ Namespace Global.Pelvera.Windows.Application.UI
 
         Public Property ViewName As String
         Public Property Title As String = String.Empty
+        Public Property Description As String = String.Empty
         Public Property IsDirty As Boolean
 
         Public Overridable Shadows Function Validate() As Boolean
