@@ -148,11 +148,11 @@ Friend Class BrowseComputersForm
             ' receives it.
             If optNetBrowser.Checked Then
 
-                ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationModeType.NetMode
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
 
             ElseIf optAD.Checked Then
 
-                ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationModeType.ADMode
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration
 
             End If
 
@@ -173,12 +173,12 @@ Friend Class BrowseComputersForm
                             ' domains were listed, so this domain's computers are loaded here
                             ' before they are copied.
                             If nodeEnterprise.FirstNode.ImageKey = "torch" Then
-                                If ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationModeType.NetMode Then
+                                If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                                     Dim blnsqlservers As Boolean
-                                    blnsqlservers = ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDataBaseType.MDB
+                                    blnsqlservers = ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
                                     HostfileName = "Hosts.lst"
                                     AppHelpers.LoadComputersToTree(IIf(blnsqlservers, mGlob.CurrentPath(HostfileName, True), ADConnectionManager.GetSQLDBName), nodeEnterprise, m_DBObject, Me.tvwEnterprise, lstrErrorLogFileName, "SCPRCOMP")
-                                ElseIf ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationModeType.ADMode Then
+                                ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
                                     AppHelpers.LoadComputersToTreeForAD(nodeEnterprise, Me.tvwEnterprise, lstrErrorLogFileName, "SCPRCOMP")
                                 End If
                                 ' The domain was ticked before its computers existed, so the newly
@@ -404,7 +404,7 @@ Friend Class BrowseComputersForm
 
         ' MDB uses "[tblServers]". SQL adds the table prefix, so a prefix "abc_" gives
         ' "[abc_SCPRCOMPtblServers]".
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDataBaseType.MDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strTablename = "[tblServers]"
         Else
             strTablename = "[" & ADConnectionManager.GetSQLTablesName() & "SCPRCOMPtblServers]"
@@ -412,7 +412,7 @@ Friend Class BrowseComputersForm
         ' The data source is picked the same way as in every LoadComputersToTree call, Hosts.lst
         ' for MDB and otherwise the SQL database name, so the cleared table is the one later
         ' loaded.
-        m_DBObject.DeleteRecords(strTablename, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDataBaseType.MDB, mGlob.CurrentPath("Hosts.lst", True), ADConnectionManager.GetSQLDBName()), "")
+        m_DBObject.DeleteRecords(strTablename, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath("Hosts.lst", True), ADConnectionManager.GetSQLDBName()), "")
     End Sub
 
     Private Sub frmBrowseComputers_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
@@ -429,10 +429,10 @@ Friend Class BrowseComputersForm
             If objExpandingNode.FirstNode.ImageKey = "torch" Then
                 ' Lets the expand repaint before window updates are locked during the load.
                 Application.DoEvents()
-                AppHelpers.LockWindowUpdate(Me.Handle.ToInt32)
-                If ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationModeType.NetMode Then
+                mGlob.LockWindowUpdate(Me.Handle.ToInt32)
+                If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                     Dim blnsqlservers As Boolean
-                    blnsqlservers = ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDataBaseType.MDB
+                    blnsqlservers = ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
                     Dim HostfileName As String = "Hosts.lst"
                     AppHelpers.LoadComputersToTree(IIf(blnsqlservers, mGlob.CurrentPath(HostfileName, True), ADConnectionManager.GetSQLDBName), objExpandingNode, m_DBObject, Me.tvwEnterprise, lstrErrorLogFileName, "SCPRCOMP")
                 Else
@@ -440,7 +440,7 @@ Friend Class BrowseComputersForm
                 End If
                 ' Each LockWindowUpdate on the form handle must be paired with this release, or
                 ' the window stops repainting.
-                AppHelpers.LockWindowUpdate(0)
+                mGlob.LockWindowUpdate(0)
             End If
 
         End If
@@ -457,7 +457,7 @@ Friend Class BrowseComputersForm
 
             ' When keyboard input is not ignored, the key is treated as a click on the selected
             ' node, so ticks spread the same way as with the mouse.
-            m_bNodeKeyPress = AppHelpers.IgnoreKeyboardInputForNodeSelection(KeyCode)
+            m_bNodeKeyPress = mGlob.IgnoreKeyboardInputForNodeSelection(KeyCode)
 
             If Not m_bNodeKeyPress Then
 
@@ -620,7 +620,7 @@ ModuleExit:
 
 ModuleError:
 
-        If Not AppHelpers.ISEmpty(lstrErrorLogFileName) Then
+        If Not mGlob.ISEmpty(lstrErrorLogFileName) Then
             AppHelpers.WriteToLogFile(lstrErrorLogFileName, Err.Number, Err.Description, C_STR_PROCNAME, "TransferSelectedServers", Nothing)
         End If
         Resume ModuleExit
@@ -650,7 +650,7 @@ ModuleError:
 
         Cursor.Current = Cursors.WaitCursor
 
-        AppHelpers.LockWindowUpdate(Me.Handle.ToInt32)
+        mGlob.LockWindowUpdate(Me.Handle.ToInt32)
 
         objEnterprise.Nodes.Clear()
 
@@ -688,7 +688,7 @@ ModuleError:
 
 ModuleExit:
 
-        AppHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
 
         Cursor.Current = Cursors.Default
 
@@ -701,7 +701,7 @@ ModuleExit:
 
 ModuleError:
 
-        If Not AppHelpers.ISEmpty(lstrErrorLogFileName) Then
+        If Not mGlob.ISEmpty(lstrErrorLogFileName) Then
             AppHelpers.WriteToLogFile(lstrErrorLogFileName, Err.Number, Err.Description, C_STR_PROCNAME, "LoadDomainsToTree", Nothing)
         End If
         Resume ModuleExit
@@ -731,9 +731,9 @@ ModuleError:
 
                 If Not nodeDomain Is Nothing Then
 
-                    If ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationModeType.NetMode Then
+                    If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                         Dim blnsqlservers As Boolean
-                        blnsqlservers = ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDataBaseType.MDB
+                        blnsqlservers = ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
                         Dim HostfileName As String = "Hosts.lst"
                         AppHelpers.LoadComputersToTree(IIf(blnsqlservers, mGlob.CurrentPath(HostfileName, True), ADConnectionManager.GetSQLDBName), nodeDomain, m_DBObject, Me.tvwEnterprise, lstrErrorLogFileName, "SCPRCOMP")
                     Else
@@ -756,7 +756,7 @@ ModuleError:
     ''' </summary>
     Private Sub cmdNewDirectoryContext_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdNewDirectoryContext.Click
         Try
-            If ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationModeType.ADMode Then
+            If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
                 Dim objDirectoryInfo As String = ""
                 Dim blnDirectoryInfo As Boolean = False
                 ADConnectionManager.GetBindingOptions(objDirectoryInfo, blnDirectoryInfo, Nothing, True)
@@ -765,7 +765,7 @@ ModuleError:
 
             End If
         Catch ex As Exception
-            If Not AppHelpers.ISEmpty(lstrErrorLogFileName) Then
+            If Not mGlob.ISEmpty(lstrErrorLogFileName) Then
                 AppHelpers.WriteToLogFile(lstrErrorLogFileName, Err.Number, Err.Description, C_STR_PROCNAME, "cmdNewDirectoryContext_Click", Nothing)
             End If
         End Try
@@ -790,7 +790,7 @@ ModuleError:
 
         Cursor.Current = Cursors.WaitCursor
 
-        AppHelpers.LockWindowUpdate(Me.Handle.ToInt32)
+        mGlob.LockWindowUpdate(Me.Handle.ToInt32)
 
         objEnterprise.Nodes.Clear()
 
@@ -815,14 +815,14 @@ ModuleError:
 
 ModuleExit:
 
-        AppHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
 
         Cursor.Current = Cursors.Default
         Exit Sub
 
 ModuleError:
 
-        If Not AppHelpers.ISEmpty(lstrErrorLogFileName) Then
+        If Not mGlob.ISEmpty(lstrErrorLogFileName) Then
             AppHelpers.WriteToLogFile(lstrErrorLogFileName, Err.Number, Err.Description, C_STR_PROCNAME, "LoadDomainsToTreeForAD", Nothing)
         End If
         Resume ModuleExit
@@ -843,7 +843,7 @@ ModuleError:
         Dim strString As String
         Dim strBuffer() As String
 
-        If Not AppHelpers.ISEmpty(strAccountName) Then
+        If Not mGlob.ISEmpty(strAccountName) Then
 
             Err.Clear()
 
@@ -887,7 +887,7 @@ ModuleError:
             tvwEnterprise.Nodes.Clear()
             If optNetBrowser.Checked Then
 
-                ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationModeType.NetMode
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
                 chkADDomainControllers.Enabled = False
                 chkADServers.Enabled = False
                 chkADWorkstations.Enabled = False
@@ -902,9 +902,9 @@ ModuleError:
                 chkADWorkstations.Checked = ADConnectionManager.IsADWorkstations
                 chkADServers.Checked = ADConnectionManager.IsADServers
                 chkADDomainControllers.Checked = ADConnectionManager.IsADDomainControllers
-                ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationModeType.ADMode
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration
             End If
-            If ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationModeType.ADMode Then
+            If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
                 LoadDomainsToTreeForAD(tvwEnterprise, False)
             Else
                 LoadDomainsToTree(tvwEnterprise)
@@ -1087,7 +1087,7 @@ ModuleError:
     ''' </summary>
     Private Sub cmdRefresh_Click(sender As System.Object, e As System.EventArgs) Handles cmdRefresh.Click
         Try
-            If ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationModeType.ADMode Then
+            If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
                 LoadDomainsToTreeForAD(tvwEnterprise, False)
             Else
                 LoadDomainsToTree(tvwEnterprise)

@@ -27,7 +27,7 @@ Partial Friend Class ComputerTreeForm
         Dim FPath As String
 
         Dim resname As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             FPath = _dataHandler.DbName("Reports")
         Else
             FPath = _dataHandler.SingleSQLDbName("Reports")
@@ -38,9 +38,9 @@ Partial Friend Class ComputerTreeForm
         ' inside the brackets.
         Dim sourcetable As String = "[" & ADConnectionManager.GetSQLTablesName + resname & "tblReportHostInputSettings]"
         Dim whereClause As String
-        whereClause = " WHERE [Report Name] = " & AppHelpers.Quotes(strReportName)
+        whereClause = " WHERE [Report Name] = " & mGlob.Quotes(strReportName)
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             cn = CreateObject("ADODB.Connection")
             blnOK = OpenConnection(cn, FPath)
         Else
@@ -52,13 +52,13 @@ Partial Friend Class ComputerTreeForm
         intHostInputOption = 0
 
         If blnOK = True Then
-            If (ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 rs = CreateObject("ADODB.Recordset")
                 ' There is no ORDER BY, so if several rows share the report name, whichever comes
                 ' first is used.
                 blnRecordSet = OpenRecordSet(rs, "SELECT [Host Input Option], [Profile Name], [Profile Type] FROM " _
-                                        & sourcetable & whereClause, cn, CursorTypeEnum.ForwardOnly _
-                                        , LockTypeEnum.ReadOnly, CursorLocationEnum.UseClient)
+                                        & sourcetable & whereClause, cn, CursorTypeEnum.adOpenForwardOnly _
+                                        , LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient)
             Else
                 blnRecordSet = OpenRecordsetEx(cn, rs, "SELECT [Host Input Option], [Profile Name], [Profile Type] FROM " _
                                         & sourcetable & whereClause)
@@ -74,14 +74,14 @@ Partial Friend Class ComputerTreeForm
                     ProfileType = CInt(rs("Profile Type").Value)
 
                 End If
-                If (ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     CloseRecordset(rs, True)
                 Else
                     CloseRecordsetEx(rs)
                 End If
 
             End If
-            If (ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 CloseConnection(cn)
             Else
                 CloseDBConnectionEx(cn)
@@ -93,14 +93,14 @@ Partial Friend Class ComputerTreeForm
 Line1:
         GetPermissionReportHostInputOption = intHostInputOption
 
-        If (ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             CloseRecordset(rs, True)
         Else
             CloseRecordsetEx(rs)
         End If
 
 
-        If (ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             CloseConnection(cn)
         Else
             CloseDBConnectionEx(cn)
@@ -128,7 +128,7 @@ errhandler:
 
         Dim resname As String = String.Empty
         Dim sourcetable As String
-        If (ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             ' Scheduled runs read the TempScheduleInfo store and all other callers read Schedule.
             ' The table name is the same in both.
             If blnFromSchedule Then
@@ -151,24 +151,24 @@ errhandler:
         End If
 
         Dim whereClause As String
-        whereClause = " where [Domain Name] = " & AppHelpers.Quotes(strDomainName)
+        whereClause = " where [Domain Name] = " & mGlob.Quotes(strDomainName)
         ' The task and report filters are added only when a value is given. Leaving one out
         ' matches any task or report for the domain, and the first row found wins.
-        If Not AppHelpers.ISEmpty(strTaskName) Then
-            whereClause = whereClause & " And [TaskName] = " & AppHelpers.Quotes(strTaskName)
+        If Not mGlob.ISEmpty(strTaskName) Then
+            whereClause = whereClause & " And [TaskName] = " & mGlob.Quotes(strTaskName)
         End If
-        If Not AppHelpers.ISEmpty(strReport) Then
-            whereClause = whereClause & " And [Report Name] = " & AppHelpers.Quotes(strReport)
+        If Not mGlob.ISEmpty(strReport) Then
+            whereClause = whereClause & " And [Report Name] = " & mGlob.Quotes(strReport)
         End If
 
-        If (ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             cn = CreateObject("ADODB.Connection")
             blnOK = OpenConnection(cn, FPath)
             ' If the Access connection fails, no recordset is opened and blnRecordSet stays False.
             If blnOK = True Then
                 rs = CreateObject("ADODB.Recordset")
-                blnRecordSet = OpenRecordSet(rs, "Select * from " & sourcetable & whereClause, cn, CursorTypeEnum.ForwardOnly _
-                                        , LockTypeEnum.ReadOnly, CursorLocationEnum.UseClient)
+                blnRecordSet = OpenRecordSet(rs, "Select * from " & sourcetable & whereClause, cn, CursorTypeEnum.adOpenForwardOnly _
+                                        , LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient)
             End If
         Else
             blnOK = OpenDBConnectionEx(cn, FPath)
@@ -186,14 +186,14 @@ errhandler:
                     ' and the error path returns 0.
                     intScanOption = CShort(rs("Scan Option").Value)
                 End If
-                If (ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     CloseRecordset(rs, True)
                 Else
                     CloseRecordsetEx(rs)
                 End If
 
             End If
-            If (ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 CloseConnection(cn)
             Else
                 CloseDBConnectionEx(cn)
@@ -205,14 +205,14 @@ errhandler:
 Line1:
         GetDomainScanOption = intScanOption
 
-        If (ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             CloseRecordset(rs, True)
         Else
             CloseRecordsetEx(rs)
         End If
 
 
-        If (ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.AccessDatabase) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             CloseConnection(cn)
         Else
             CloseDBConnectionEx(cn)
