@@ -114,6 +114,14 @@ Public Class PermissionManagerinfo
     Public Property SelectedACE As System.Windows.Forms.ListView
     Public Property IsErrorFreeStatus As Boolean = True
     Public Property ErrorDescription As List(Of String) = New List(Of String)
+    ' Set by the main window before a wizard opens; the wizard clears IsDialogCancelled on Finish.
+    Public Property ReportCategory As String = String.Empty
+    Public Property ReportKey As String = String.Empty
+    Public Property IspermissionReport As Boolean
+    Public Property IsSearchReport As Boolean
+    Public Property IsDialogCancelled As Boolean
+    Public Property SourceFolderList As List(Of String) = New List(Of String)
+    Public Property TargetFolderList As List(Of String) = New List(Of String)
 
     ''' <summary>One access entry of a path as the modify forms list it; Index is its place in Shares.</summary>
     Public Structure ShareType
