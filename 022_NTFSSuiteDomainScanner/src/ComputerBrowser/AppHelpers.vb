@@ -69,5 +69,96 @@ Public Module AppHelpers
         objToolTip.Show(strText, objControl, objControl.Width \ 2, objControl.Height \ 2, 3000)
     End Sub
 
+    ''' <summary>
+    ''' Visits each row of a scan-profile table of the back end in use (Access file strDatabase, or
+    ''' the SQL Server table under the SCPR prefix); False when the table cannot be read.
+    ''' </summary>
+    Private Function ReadProfileTable(ByVal strDatabase As String, ByVal strTable As String, ByVal strSqlPrefix As String, ByVal onRow As Action(Of Object), ByVal strErrorLogFileName As String) As Boolean
+        Dim objConnection As Object = Nothing
+        Dim objRecordset As Object = Nothing
+        Dim blnOpen As Boolean
+        Try
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                blnOpen = mGlob.OpenConnection(objConnection, strDatabase)
+                If blnOpen Then blnOpen = mGlob.OpenRecordSet(objRecordset, "SELECT * FROM [" & strTable & "]", objConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
+            Else
+                blnOpen = mGlob.OpenDBConnectionEx(objConnection, strDatabase)
+                If blnOpen Then blnOpen = mGlob.OpenRecordsetEx(objConnection, objRecordset, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName() & strSqlPrefix & strTable & "]")
+            End If
+            If blnOpen Then
+                Do While Not objRecordset.EOF
+                    onRow(objRecordset)
+                    objRecordset.MoveNext()
+                Loop
+            End If
+        Catch ex As Exception
+            blnOpen = False
+            WriteToLogFile(strErrorLogFileName, Err.Number, ex.Message, "AppHelpers", "ReadProfileTable")
+        Finally
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                mGlob.CloseRecordset(objRecordset)
+                mGlob.CloseConnection(objConnection)
+            Else
+                mGlob.CloseRecordsetEx(objRecordset)
+                mGlob.CloseDBConnectionEx(objConnection)
+            End If
+        End Try
+        Return blnOpen
+    End Function
+
+    ''' <summary>The names of the saved user/group scan profiles, each once.</summary>
+    Public Function GetUserSavedProfileListFromDB(ByVal strDatabase As String, ByRef lstProfiles As List(Of String), ByVal strErrorLogFileName As String) As Boolean
+        If lstProfiles Is Nothing Then lstProfiles = New List(Of String)
+        Dim lstNames As List(Of String) = lstProfiles
+        Return ReadProfileTable(strDatabase, "tblUserSavedProfiles", NTFSSecurityManagementSuiteCommon.mGlob.SCANPROF_USER,
+                                Sub(rs)
+                                    Dim strName As String = mGlob.Nvl(rs("Profile Name").Value, "")
+                                    If Not lstNames.Contains(strName) Then lstNames.Add(strName)
+                                End Sub, strErrorLogFileName)
+    End Function
+
+    ''' <summary>The profile's accounts: account name to (account type, host name).</summary>
+    Public Function GetUserProfileSavedAccounts(ByVal strProfileName As String, ByVal strDatabase As String, ByRef dctAccounts As Dictionary(Of String, List(Of String)), ByVal strErrorLogFileName As String) As Boolean
+        If dctAccounts Is Nothing Then dctAccounts = New Dictionary(Of String, List(Of String))
+        Dim dctFound As Dictionary(Of String, List(Of String)) = dctAccounts
+        Return ReadProfileTable(strDatabase, "tblUserSavedProfileDetails", NTFSSecurityManagementSuiteCommon.mGlob.SCANPROF_USER,
+                                Sub(rs)
+                                    Dim strAccount As String = mGlob.Nvl(rs("Account Name").Value, "")
+                                    If String.Equals(mGlob.Nvl(rs("Profile Name").Value, ""), strProfileName, StringComparison.OrdinalIgnoreCase) AndAlso Not dctFound.ContainsKey(strAccount) Then
+                                        dctFound.Add(strAccount, New List(Of String) From {mGlob.Nvl(rs("Account Type").Value, ""), mGlob.Nvl(rs("Host Name").Value, "")})
+                                    End If
+                                End Sub, strErrorLogFileName)
+    End Function
+
+    ''' <summary>The profile's options (account kinds, scan profile) into objInfo.</summary>
+    Public Function GetSavedUserProfilesDetails(ByVal strProfileName As String, ByVal strDatabase As String, ByVal objInfo As NTFSSuiteDomainScanner.UserProfileInfo, ByVal strErrorLogFileName As String) As Boolean
+        Return ReadProfileTable(strDatabase, "tblUserSavedProfiles", NTFSSecurityManagementSuiteCommon.mGlob.SCANPROF_USER,
+                                Sub(rs)
+                                    If String.Equals(mGlob.Nvl(rs("Profile Name").Value, ""), strProfileName, StringComparison.OrdinalIgnoreCase) Then
+                                        objInfo.ScanProfileMode = CInt(mGlob.Nvl(rs("Profile Type").Value, "0"))
+                                        objInfo.SelectedScanProfileName = mGlob.Nvl(rs("Scan Profile Name").Value, "")
+                                        objInfo.IsUserAccount = CBool(mGlob.Nvl(rs("Is UserAccount").Value, "True"))
+                                        objInfo.IsLocalGroup = CBool(mGlob.Nvl(rs("Is LocalGroup").Value, "True"))
+                                        objInfo.IsGlobalGroup = CBool(mGlob.Nvl(rs("Is GlobalGroup").Value, "True"))
+                                    End If
+                                End Sub, strErrorLogFileName)
+    End Function
+
+    ''' <summary>The computer scan-profile names (ScanProfile.GetSavedProfiles) under strAppPath.</summary>
+    Public Function GetSavedProfiles(ByRef varProfiles As Object, ByVal strErrorLogFileName As String, ByVal strAppPath As String) As Boolean
+        Dim objProfile As New NTFSSuiteDomainScanner.ScanProfile
+        Return objProfile.Initialize(strAppPath, strErrorLogFileName, mGlob.VersionNumber) AndAlso objProfile.GetSavedProfiles(varProfiles)
+    End Function
+
+    Public Function GetDomainListForScanProfile(ByVal strProfileName As String, ByRef varDomainList As Object, ByRef varEntriesRead As Object, ByVal strAppPath As String, ByVal strErrorLogFileName As String) As Boolean
+        Dim objProfile As New NTFSSuiteDomainScanner.ScanProfile
+        Return objProfile.Initialize(strAppPath, strErrorLogFileName, mGlob.VersionNumber) AndAlso objProfile.GetProfileDomainList(strProfileName, varDomainList, varEntriesRead)
+    End Function
+
+    Public Function GetComputerListForScanProfile(ByVal strProfileName As String, ByVal strDomainName As String, ByRef varComputerList As Object, ByRef varEntriesRead As Object, ByVal strAppPath As String, ByVal strErrorLogFileName As String) As Boolean
+        Dim objProfile As New NTFSSuiteDomainScanner.ScanProfile
+        Return objProfile.Initialize(strAppPath, strErrorLogFileName, mGlob.VersionNumber) AndAlso objProfile.GetProfileComputerList(strProfileName, strDomainName, varComputerList, varEntriesRead)
+    End Function
+
 End Module
 End Namespace

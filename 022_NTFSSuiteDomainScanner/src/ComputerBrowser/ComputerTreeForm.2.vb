@@ -7,7 +7,7 @@ Partial Friend Class ComputerTreeForm
     ''' under ANodeDomain in Domain Controllers, Servers and Workstations groups. Without one, the
     ''' tree is cleared first. Any error ends the load silently and leaves the nodes added so far.
     ''' </summary>
-    Public Sub AddNodesForShares(ByRef ATree As TreeView, ByRef ANodeDomain As TreeNode, ByRef ABWithSelectedPicture As Boolean, ByRef AStr_SelPict As String, Optional ByRef AStr_DomainName As String = "", Optional ByRef ABWithRoot As Boolean = True)
+    Public Shared Sub AddNodesForShares(ByRef ATree As TreeView, ByRef ANodeDomain As TreeNode, ByRef ABWithSelectedPicture As Boolean, ByRef AStr_SelPict As String, Optional ByRef AStr_DomainName As String = "", Optional ByRef ABWithRoot As Boolean = True)
 
         Dim blnopenconnection As Boolean
         Dim StrServerType As String

@@ -215,14 +215,14 @@ Public Sub FillTreeWithComputersEXForShares(ByRef ATTreeView As TreeView, ByRef 
             ADConnectionManager.GetBindingCredentials(StrDomainAtTextApi, ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, IsLocalBind)
             ADConnectionManager.IsLocalBinding = IsLocalBind
             ADConnectionManager.ShowStatusEnumeration("enumerateex", ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, ADConnectionManager.IsLocalBinding, ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-            AddNodesForShares(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+            ComputerTreeForm.AddNodesForShares(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
         Else
             ' Without binding options, Zap is run on tblADServers for this domain only before the
             ' nodes are added.
             Dim sqlQuery As String = "tblADServers"
             Call Zap(sqlQuery, CurrentPath("NTFSSAMain.lst", True), "[Domain Name]=" & Quotes(StrDomainAtTextApi))
 
-            AddNodesForShares(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+            ComputerTreeForm.AddNodesForShares(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
             ' If the domain still shows domainerror after loading, its first child is reused as
             ' the "none found" entry. This needs that child to exist.
             If ANodeDomain.ImageKey = "domainerror" Then
@@ -235,7 +235,7 @@ Public Sub FillTreeWithComputersEXForShares(ByRef ATTreeView As TreeView, ByRef 
 
     Else
 
-        AddNodesForShares(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+        ComputerTreeForm.AddNodesForShares(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
         If ANodeDomain.ImageKey = "domainerror" Then
             ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
             ANodeDomain.ImageKey = "domainerror"

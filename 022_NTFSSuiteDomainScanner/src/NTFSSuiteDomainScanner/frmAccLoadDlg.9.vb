@@ -64,10 +64,10 @@ L1:
         Dim strUserNames() As String = Nothing
         Try
             Dim strPassword, strUserName As String
-            Dim objSession As frmSession
+            Dim objSession As Object
             Collect = True
             iIndex = -1
-            If BackEndDatabase = 1 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
                 strStatusTable = "[" & GetSQLTablesName() & "Enumerationtblstatus]"
             Else
                 strStatusTable = "[tblstatus]"
@@ -76,7 +76,7 @@ L1:
             ' "Enumeration-UserGroups" report. A server that already has a row is skipped. With
             ' BackEndDatabase = 1 the query goes to the SQL database and its prefixed table;
             ' otherwise it goes to the local Enumeration.ark file.
-            If Not HasData("Select [ReportStatus] from " & strStatusTable & " where [Src] = " & Quotes("\\" & varServers) & " And [ReportName] = " & Quotes("Enumeration-UserGroups"), CStr(IIf(BackEndDatabase = 0, CurrentPath(ENUMERATION, True), GetSQLDBName()))) Then
+            If Not HasData("Select [ReportStatus] from " & strStatusTable & " where [Src] = " & Quotes("\\" & varServers) & " And [ReportName] = " & Quotes("Enumeration-UserGroups"), CStr(IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, CurrentPath(ENUMERATION, True), GetSQLDBName()))) Then
                 iIndex = iIndex + 1
                 ReDim strServers(iIndex)
                 ReDim strUserNames(iIndex)
@@ -93,8 +93,8 @@ L1:
                 Dim dlgResult As DialogResult = Nothing
                 ' If the NetBIOS domain lookup fails with these credentials, the session dialog
                 ' asks for new ones. Cancel leaves without enumerating anything.
-                If Not GetNetBiosDomainName(varServers, strUserName, strPassword, "", True, Nothing, "") Then
-                    objSession = New frmSession
+                If Not NTFSSecurityManagementSuiteCommon.Utilities.GetNetBiosDomainName(varServers, strUserName, strPassword, "", True, Nothing, "") Then
+                    objSession = CreateObject("NTFSSECURITYMANAGEMENTSUITE.frmSession")
                     With objSession
                         .lblServerName.Text = varServers
                         dlgResult = .ShowDialog()
@@ -118,7 +118,7 @@ L1:
             objARKInfo.bstrInteractive = "Y"
             objARKInfo.ErrorLogFileName = CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
             objARKInfo.IsMDB = True
-            If BackEndDatabase = 1 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
                 ' "where 1=2" returns no rows, giving empty recordsets that carry each table's
                 ' columns for the enumerator to add to. If any of the three cannot be opened,
                 ' nothing is enumerated.
@@ -129,7 +129,7 @@ L1:
                 objARKInfo.rsSQLConnct = rsAccounts
                 objARKInfo.rsStatus = rsStatus
                 objARKInfo.rsErrorInfo = rsErrorInfo
-            ElseIf BackEndDatabase = 0 Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
                 objARKInfo.IsMDB = True
             End If
             ' The arrays are sized to iIndex, which is at most 0 here, so this loop covers one

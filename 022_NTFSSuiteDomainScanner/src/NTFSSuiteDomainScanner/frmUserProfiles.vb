@@ -229,7 +229,7 @@ Public Class frmUserProfiles
             objUserProfileInfoObject.IsUserAccount = True
             objUserProfileInfoObject.OperationMode = CStr(0)
             objUserProfileInfoObject.ProfileName = String.Empty
-            objUserProfileInfoObject.ScanProfileMode = ScanProfiles.ProfileType.UserType
+            objUserProfileInfoObject.ScanProfileMode = UserProfileInfo.ProfileType.UserType
             objUserProfileInfoObject.SelectedScanProfileName = String.Empty
             objUserProfileInfoObject.SelectedServers.Clear()
             objUserProfileInfoObject.SelectedUserAccounts.Clear()
