@@ -73,7 +73,7 @@ Public Module AppHelpers
     ''' Visits each row of a scan-profile table of the back end in use (Access file strDatabase, or
     ''' the SQL Server table under the SCPR prefix); False when the table cannot be read.
     ''' </summary>
-    Private Function ReadProfileTable(ByVal strDatabase As String, ByVal strTable As String, ByVal strSqlPrefix As String, ByVal onRow As Action(Of Object), ByVal strErrorLogFileName As String) As Boolean
+    Friend Function ReadProfileTable(ByVal strDatabase As String, ByVal strTable As String, ByVal strSqlPrefix As String, ByVal onRow As Action(Of Object), ByVal strErrorLogFileName As String) As Boolean
         Dim objConnection As Object = Nothing
         Dim objRecordset As Object = Nothing
         Dim blnOpen As Boolean
@@ -159,6 +159,64 @@ Public Module AppHelpers
         Dim objProfile As New NTFSSuiteDomainScanner.ScanProfile
         Return objProfile.Initialize(strAppPath, strErrorLogFileName, mGlob.VersionNumber) AndAlso objProfile.GetProfileComputerList(strProfileName, strDomainName, varComputerList, varEntriesRead)
     End Function
+
+    ''' <summary>
+    ''' Lists the domain node's computers (browser service, through NTFSSecSuiteSupport.ARKInfo into
+    ''' tblServers of strDatabase) and shows them under the node in place of its placeholder.
+    ''' </summary>
+    Public Sub LoadComputersToTree(ByVal strDatabase As String, ByRef objDomainNode As TreeNode, ByVal objDBObject As NTFSSuiteDomainScanner.ScanDatabase, ByVal objTree As TreeView, ByVal strErrorLogFileName As String, ByVal strSqlPrefix As String)
+        Dim objARKInfo As Object = Nothing
+        Dim objConnection As Object = Nothing
+        Dim objRecordset As Object = Nothing
+        Dim blnMDB As Boolean = (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess)
+        Dim strTable As String = If(blnMDB, "tblServers", ADConnectionManager.GetSQLTablesName() & strSqlPrefix & "tblServers")
+        Dim strDomain As String = objDomainNode.Text
+        Try
+            objARKInfo = CreateObject("NTFSSecSuiteSupport.ARKInfo")
+            objARKInfo.ErrorLogFileName = strErrorLogFileName
+            objARKInfo.IsMDB = blnMDB
+            If Not blnMDB Then
+                If Not mGlob.GetSQLRecordSet(objConnection, objRecordset, strDatabase, "Select * from [" & strTable & "] where 1=2") Then Exit Sub
+                objARKInfo.rsSQLConnct = objRecordset
+            End If
+            objARKInfo.GetComputersInDomain(strDomain, strDatabase, 0)
+            Dim lstHosts As New List(Of String)
+            ReadProfileTable(strDatabase, "tblServers", strSqlPrefix,
+                             Sub(rs)
+                                 If String.Equals(mGlob.Nvl(rs("Domain Name").Value, ""), strDomain, StringComparison.OrdinalIgnoreCase) Then lstHosts.Add(mGlob.Nvl(rs("Host Name").Value, ""))
+                             End Sub, strErrorLogFileName)
+            AddComputerNodes(objDomainNode, lstHosts)
+        Catch ex As Exception
+            WriteToLogFile(strErrorLogFileName, Err.Number, ex.Message, "AppHelpers", "LoadComputersToTree")
+        Finally
+            If Not blnMDB Then
+                mGlob.CloseRecordsetEx(objRecordset)
+                mGlob.CloseDBConnectionEx(objConnection)
+            End If
+            objARKInfo = Nothing
+        End Try
+    End Sub
+
+    ''' <summary>The domain node's computers from the directory (ADConnectionManager), under the node.</summary>
+    Public Sub LoadComputersToTreeForAD(ByRef objDomainNode As TreeNode, ByVal objTree As TreeView, ByVal strErrorLogFileName As String, ByVal strSqlPrefix As String)
+        Try
+            Dim dctComputers As New Dictionary(Of String, String)
+            ADConnectionManager.EnumerateADComputersForDomain(objDomainNode.Text, dctComputers)
+            AddComputerNodes(objDomainNode, New List(Of String)(dctComputers.Keys))
+        Catch ex As Exception
+            WriteToLogFile(strErrorLogFileName, Err.Number, ex.Message, "AppHelpers", "LoadComputersToTreeForAD")
+        End Try
+    End Sub
+
+    ''' <summary>Replaces the domain node's children (its placeholder) with the computers, keyed in lower case.</summary>
+    Private Sub AddComputerNodes(ByVal objDomainNode As TreeNode, ByVal lstHosts As List(Of String))
+        objDomainNode.Nodes.Clear()
+        For Each strHost As String In lstHosts
+            If strHost <> "" AndAlso Not objDomainNode.Nodes.ContainsKey(LCase(strHost)) Then
+                objDomainNode.Nodes.Add(LCase(strHost), UCase(strHost), "aunchecked", "aunchecked").Checked = objDomainNode.Checked
+            End If
+        Next
+    End Sub
 
 End Module
 End Namespace

@@ -158,5 +158,81 @@ Public Class ScanProfile
         Return Not String.IsNullOrEmpty(mAppliedProfileName)
     End Function
 
+    ''' <summary>
+    ''' Every domain of the network (mGlob.GetDomainList fills tblDomains of NTFSSAMain.lst, or the
+    ''' SQL Server domain table), as an array with its count.
+    ''' </summary>
+    Public Function RetrieveAllDomain(ByRef varDomainList As Object, ByRef varEntriesRead As Object) As Boolean
+        Dim lstDomains As New List(Of String)
+        Dim strDatabase As String = If(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath("NTFSSAMain.lst", True), ADConnectionManager.GetSQLDBName())
+        mGlob.GetDomainList(strDatabase, False)
+        Dim blnRead As Boolean = ComputerBrowser.AppHelpers.ReadProfileTable(strDatabase, "tblDomains", "MainDB",
+                                                                              Sub(rs)
+                                                                                  Dim strDomain As String = mGlob.Nvl(rs("Domain Name").Value, "")
+                                                                                  If strDomain <> "" AndAlso Not lstDomains.Contains(strDomain) Then lstDomains.Add(strDomain)
+                                                                              End Sub, mErrorLogFileName)
+        varDomainList = If(lstDomains.Count = 0, Nothing, lstDomains.ToArray())
+        varEntriesRead = lstDomains.Count
+        Return blnRead
+    End Function
+
+    ''' <summary>
+    ''' Writes a profile of selected computers ("DOMAIN\COMPUTER" each) in place of any saved
+    ''' profile of the same name.
+    ''' </summary>
+    Public Function SaveProfile(ByVal strProfileName As String, ByVal lstComputers As List(Of String)) As Boolean
+        DeleteProfile(strProfileName)
+        Dim blnSaved As Boolean
+        Dim eType As Integer = mVariables.ScanProfileTypeEnum.spTypeSelectedComputerList
+        Dim objConnection As Object = Nothing
+        Dim objRecordset As Object = Nothing
+        Dim blnMDB As Boolean = (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess)
+        Dim strPrefix As String = If(blnMDB, String.Empty, ADConnectionManager.GetSQLTablesName() & mGlob.SCANPROF_COMPUTER)
+        Try
+            If blnMDB Then
+                If Not mGlob.OpenConnection(objConnection, System.IO.Path.Combine(mAppPath, mGlob.ENTERPRISE_PROFILE_DB_NAME)) Then Return False
+                mGlob.OpenRecordSet(objRecordset, "SELECT * FROM [tblSavedProfiles] WHERE 1=2", objConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic, mGlob.CursorLocationEnum.adUseClient)
+            Else
+                If Not mGlob.OpenDBConnectionEx(objConnection, ADConnectionManager.GetSQLDBName()) Then Return False
+                mGlob.OpenRecordsetEx(objConnection, objRecordset, "SELECT * FROM [" & strPrefix & "tblSavedProfiles] WHERE 1=2")
+            End If
+            objRecordset.AddNew()
+            objRecordset("Profile Name").Value = strProfileName
+            objRecordset("Profile Type").Value = eType
+            objRecordset("Version").Value = mVersion
+            objRecordset("Obsolete").Value = False
+            objRecordset.Update()
+            objRecordset.Close()
+            objRecordset = Nothing
+            If blnMDB Then
+                mGlob.OpenRecordSet(objRecordset, "SELECT * FROM [tblSavedProfileDetails] WHERE 1=2", objConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic, mGlob.CursorLocationEnum.adUseClient)
+            Else
+                mGlob.OpenRecordsetEx(objConnection, objRecordset, "SELECT * FROM [" & strPrefix & "tblSavedProfileDetails] WHERE 1=2")
+            End If
+            For Each strComputer As String In lstComputers
+                Dim intSlash As Integer = strComputer.IndexOf("\"c)
+                objRecordset.AddNew()
+                objRecordset("Profile Name").Value = strProfileName
+                objRecordset("Profile Type").Value = eType
+                objRecordset("OS Type Mask").Value = ComputerBrowser.ScanConstants.OS_TYPE_ALL
+                objRecordset("Domain Name").Value = If(intSlash < 0, String.Empty, strComputer.Substring(0, intSlash))
+                objRecordset("Host Name").Value = strComputer.Substring(intSlash + 1)
+                objRecordset.Update()
+            Next
+            blnSaved = True
+        Catch ex As Exception
+            ComputerBrowser.AppHelpers.WriteToLogFile(mErrorLogFileName, Err.Number, ex.Message, MODULE_NAME, "SaveProfile")
+        Finally
+            If blnMDB Then
+                mGlob.CloseRecordset(objRecordset)
+                mGlob.CloseConnection(objConnection)
+            Else
+                mGlob.CloseRecordsetEx(objRecordset)
+                mGlob.CloseDBConnectionEx(objConnection)
+            End If
+        End Try
+        Return blnSaved
+    End Function
+
 End Class
 End Namespace
