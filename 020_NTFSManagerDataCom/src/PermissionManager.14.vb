@@ -234,7 +234,7 @@ Partial Public Class PermissionManager
             ' The recovery step runs only for paths that are not on a local drive, and it runs
             ' even when the loop wrote nothing.
             If IslocalDrive = False Then
-                recoverOrignalPermissionForShare(fullfolderpath, IspermissionProtected)
+                CheckandAllowInheritance(fullfolderpath, IspermissionProtected)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -270,7 +270,7 @@ Partial Public Class PermissionManager
                 flinfo.SetAccessControl(flsecurity)
             Next
             If IslocalDrive = False Then
-                recoverOrignalPermissionForShare(fullfilepath, IspermissionProtected)
+                CheckandAllowInheritance(fullfilepath, IspermissionProtected)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -326,7 +326,7 @@ Partial Public Class PermissionManager
                 drinfo.SetAccessControl(DirSd)
             Next
             If IslocalDrive = False Then
-                recoverOrignalPermissionForShare(fullfolderpath, IspermissionProtected)
+                CheckandAllowInheritance(fullfolderpath, IspermissionProtected)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -359,7 +359,7 @@ Partial Public Class PermissionManager
                 flinfo.SetAccessControl(flsecurity)
             Next
             If IslocalDrive = False Then
-                recoverOrignalPermissionForShare(fullfilepath, IspermissionProtected)
+                CheckandAllowInheritance(fullfilepath, IspermissionProtected)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -377,9 +377,9 @@ Partial Public Class PermissionManager
         Try
             SetStausTextnew(SharedFolder, "", "Updating allow permissions for the selected account...", "")
             If System.IO.Directory.Exists(SharedFolder) = True Then
-                RemoveBasicEmptyAllowRightsAccountFromDirectory(SharedFolder)
+                RemoveBasicEmptyAllowRightsAccountforDir(SharedFolder)
             ElseIf System.IO.File.Exists(SharedFolder) = True Then
-                RemoveBasicEmptyAllowRightsAccountFromFile(SharedFolder)
+                RemoveBasicEmptyAllowRightsAccountforFile(SharedFolder)
             Else
                 IsErrorFreeStatus = False
                 If ErrorDescription.Contains(SharedFolder + " not found") = False Then

@@ -23,7 +23,7 @@ Partial Public Class PermissionManager
     Private pfsrItem As System.Security.AccessControl.FileSystemAccessRule
     Private controlType As System.Security.AccessControl.AccessControlType
     Private inheritanceFlag As System.Security.AccessControl.InheritanceFlags
-    Private propagationFlag As System.Security.AccessControl.PropagationFlags
+    Private selectedPropagationFlag As System.Security.AccessControl.PropagationFlags
     Private fileSystemRight As System.Security.AccessControl.FileSystemRights
     Private accountNameString As String
     Private SID_value As String
@@ -276,14 +276,14 @@ Partial Public Class PermissionManager
                     If IsGrantActive Then 'Checking whether Grant Permission option is selected or not 
                         ApplynewFilepermissionfromParentnew(FilePath, False)
                     ElseIf IsCopyActive Then 'Checking whether Apply Existing Permissions Is selected or not 
-                        AddCopyPermissiontoFile(FilePath, False)
+                        ApplynewPermissiontoFile(FilePath, False)
                     End If
                 ElseIf ReplacePermissions Then 'Checking Replace permissions condition
                     If IsGrantActive Then 'Checking whether Grant Permission option is selected or not
-                        RemoveExplicitFilepermission(FilePath)
+                        ReplaceAllImmediateChildrenOfFile(FilePath)
                     ElseIf IsCopyActive Then ' Checking whether Apply Existing Permissions Is selected or not 
-                        ReplaceCopyPermissiontoFile(FilePath, CopyPermission)
-                        AddCopyPermissiontoFile(FilePath, False)
+                        LoadSharePermissionProperty(FilePath, CopyPermission)
+                        ApplynewPermissiontoFile(FilePath, False)
                     End If
                 ElseIf RemoveExplicitPermissions Then 'Checking Remove Permissions conditions
                     If IsGrantActive Then 'Checking whether Grant Permission option is selected or not
@@ -293,7 +293,7 @@ Partial Public Class PermissionManager
                         ApplynewFilepermissionfromParentnew(FilePath, False)
                     ElseIf IsCopyActive Then 'Checking whether Apply Existing Permissions Is selected or not
                         RemoveSpecificAccountallpermissionforFile(FilePath)
-                        AddCopyPermissiontoFile(FilePath, False)
+                        ApplynewPermissiontoFile(FilePath, False)
                     End If
                 End If
             End If
@@ -333,9 +333,9 @@ Partial Public Class PermissionManager
                     End If
                 ElseIf ReplacePermissions Then 'Checking Replace permissions condition
                     If IsGrantActive Then 'Checking whether Grant Permission option is selected or not
-                        ReplaceCopyPermissiontoDirectory(dirPath)
+                        Replaceexistingaccountpermissions(dirPath)
                     ElseIf IsCopyActive Then ' Checking whether Apply Existing Permissions Is selected or not 
-                        AddCopyPermissiontoDirectory(dirPath)
+                        ResetExistPermissionInDirectoryforCopy(dirPath)
                     End If
                 ElseIf RemoveExplicitPermissions Then 'Checking Remove Permissions conditions
                     If IsGrantActive Then 'Checking whether Grant Permission option is selected or not
@@ -413,7 +413,7 @@ Partial Public Class PermissionManager
             ' isItemInherited is True only when at least one explicit rule was removed. With none
             ' removed, the ACL is written back unchanged and inheritance is not touched.
             If isItemInherited = True Then
-                ReenableInheritance(dirPath, continueInheritanceParent)
+                CheckandAllowInheritance(dirPath, continueInheritanceParent)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -479,7 +479,7 @@ Partial Public Class PermissionManager
             Next
             setFilecontroller(pdsnNew, fi)
             If isItemInherited = True Then
-                ReenableInheritance(FilePath, continueInheritanceParent)
+                CheckandAllowInheritance(FilePath, continueInheritanceParent)
             End If
 
         Catch ex As Exception
@@ -512,7 +512,7 @@ Partial Public Class PermissionManager
             ' gets a rule of the same shape.
             controlType = GetselectedAccessControlType()
             inheritanceFlag = GetselectedInheritenceflag()
-            propagationFlag = GetselectedPropagationflag()
+            selectedPropagationFlag = GetselectedPropagationflag()
             fileSystemRight = CollectSelectedPermission()
             For Each accountName As String In SelectedAccounts
 
@@ -531,8 +531,8 @@ Partial Public Class PermissionManager
                     ' A failed trust check only records a message. The rule is still added and
                     ' IsErrorFreeStatus is not changed.
                     If CheckTrust Then
-                        If Not CompareDomainName(pathdir, accountNameString) Then '-- CHECK FOR TRUST RELATIONSHIP AVAILABLE FOR USERS AND PATH DOMAIN
-                            If Not ValidateTrustrelationShip(pathdir, accountNameString) Then
+                        If Not CheckUserandShareDomainName(pathdir, accountNameString) Then '-- CHECK FOR TRUST RELATIONSHIP AVAILABLE FOR USERS AND PATH DOMAIN
+                            If Not CheckTrustedDomain(pathdir, accountNameString) Then
                                 ErrorDescription.Add("The domains for the share path """ & pathdir & """ and the user name """ & accountNameString & """ are different. The account will be displayed as SID only if the appropriate trust relationship does not exist between the domains. ")
                                 WriteToLog(Err.Number, "The domains for the share path """ & pathdir & """ and the user name """ & accountNameString & """ are different. The account will be displayed as SID only if the appropriate trust relationship does not exist between the domains. ", "DataCom-Permission Manager", "ApplynewPermissiontoDirectory")
                             End If
@@ -543,7 +543,7 @@ Partial Public Class PermissionManager
                     End If
                     ' The rule is built from the resolved SID and uses the rights and flags read
                     ' before the loop.
-                    UserDirrule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(SID_value), fileSystemRight, inheritanceFlag, propagationFlag, controlType)
+                    UserDirrule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(SID_value), fileSystemRight, inheritanceFlag, selectedPropagationFlag, controlType)
                     pdsnFile.AddAccessRule(UserDirrule)
 
                 Else
@@ -563,7 +563,7 @@ Partial Public Class PermissionManager
             WriteToLog(Err.Number, "AddpermissiontoDir - Started", "DataCom-Permission Manager", "ApplynewPermissiontoDirectory")
             ' This passes the protection state captured before any rule was added, not the state
             ' after the write.
-            ReenableInheritance(pathdir, continueInheritanceParent)
+            CheckandAllowInheritance(pathdir, continueInheritanceParent)
 
         Catch ex As Exception
             IsErrorFreeStatus = False

@@ -11,7 +11,7 @@ Partial Public Class frmCompareShares
     ''' For each report tab in cTV, replaces that tab's tblSchedules rows with one row per host node
     ''' in sTV. Any exception is logged and swallowed, so the caller gets no failure signal.
     ''' </summary>
-    Private Sub AddHostsForDomainReportsInDB(ByRef cTV As Object, ByRef sTV As Object, ByRef AddOnNoHost As Boolean, ByRef inputOption As NtfsSecurityReports.AppConstants.HostInputSource, Optional ByVal reportType As String = "", Optional ByVal reportSubType As NtfsSecurityReports.AppConstants.ComputerListType = NtfsSecurityReports.AppConstants.ComputerListType.spTypeUnknown)
+    Private Sub AddHostsForDomainReportsInDB(ByRef cTV As Object, ByRef sTV As Object, ByRef AddOnNoHost As Boolean, ByRef inputOption As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum, Optional ByVal reportType As String = "", Optional ByVal reportSubType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown)
         Dim tempRecordSet As Object = Nothing
         Dim tempDb As Object = Nothing
 
@@ -49,7 +49,7 @@ Partial Public Class frmCompareShares
                         ' Old rows for this tab are removed first, so a rerun replaces them rather
                         ' than adding duplicates. 128 is ADO's adExecuteNoRecords, so no recordset
                         ' is built for the delete.
-                        tempDb.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & tableResName & "tblSchedules] where [STab] = " & NtfsSecurityReports.ReportHelpers.Quotes(subCategoryName), , 128S)
+                        tempDb.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & tableResName & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(subCategoryName), , 128S)
                     End If
                     Dim noOption As String = Nothing
                     Dim TVSelected As Boolean = True
@@ -88,7 +88,7 @@ Partial Public Class frmCompareShares
 
                                 ' Skips empty names and the placeholder node, compared
                                 ' case-insensitively.
-                                If (Not NtfsSecurityReports.ReportHelpers.ISEmpty(cTVMember)) And Not (cTVMember.ToLower = "No Servers/Workstations found".ToLower) Then
+                                If (Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(cTVMember)) And Not (cTVMember.ToLower = "No Servers/Workstations found".ToLower) Then
                                     tempRecordSet.AddNew()
                                     ' True writes Host Input Option and takes RLevel from the tab
                                     ' name. False writes the fixed RLevel "Reports" and Option
@@ -146,7 +146,7 @@ Partial Public Class frmCompareShares
     ''' Same as the domain version, except that every tab is rewritten without a trust check, and
     ''' Src Name is the full node name rather than a part of it.
     ''' </summary>
-    Private Sub AddHostsForServerReportsInDB(ByRef cTV As Object, ByRef sTV As Object, ByRef AddOnNoHost As Boolean, ByRef inputOption As NtfsSecurityReports.AppConstants.HostInputSource, Optional ByVal reportType As String = "", Optional ByVal reportSubType As NtfsSecurityReports.AppConstants.ComputerListType = NtfsSecurityReports.AppConstants.ComputerListType.spTypeUnknown)
+    Private Sub AddHostsForServerReportsInDB(ByRef cTV As Object, ByRef sTV As Object, ByRef AddOnNoHost As Boolean, ByRef inputOption As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum, Optional ByVal reportType As String = "", Optional ByVal reportSubType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown)
         Dim tempRecordSet As Object = Nothing
         Dim tempDb As Object = Nothing
 
@@ -169,7 +169,7 @@ Partial Public Class frmCompareShares
                     Dim host As String = Nothing
                     subCategoryName = cTV.Nodes(nodeIndex).Name
                     ' Runs for every tab, unlike the domain version.
-                    tempDb.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & tableResName & "tblSchedules] where [STab] = " & NtfsSecurityReports.ReportHelpers.Quotes(subCategoryName), , 128S)
+                    tempDb.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & tableResName & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(subCategoryName), , 128S)
 
                     NtfsSecurityReports.ReportHelpers.SaveReportHostInputOption(subCategoryName, host, True, inputOption, reportType, reportSubType)
 
@@ -195,7 +195,7 @@ Partial Public Class frmCompareShares
                             cTVMember = sTV.Nodes(cTVindex).Name
                             cTVMember1 = Mid(cTVMember, InStr(cTVMember, "\") + 1)
                             ' Tested on the full node name, which is also what gets stored.
-                            If (Not NtfsSecurityReports.ReportHelpers.ISEmpty(cTVMember)) And Not (cTVMember.ToLower = "No Servers/Workstations found".ToLower) Then
+                            If (Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(cTVMember)) And Not (cTVMember.ToLower = "No Servers/Workstations found".ToLower) Then
                                 tempRecordSet.AddNew()
                                 If AddOnNoHost = True Then
                                     tempRecordSet("Src Name") = cTVMember
@@ -345,7 +345,7 @@ ExitFun:
             cmdEditProfile.Enabled = (index = 2)
 
             If index = 2 Then
-                _currentProfile = NtfsSecurityReports.AppConstants.HostInputSource.HostInputOptionFromScanProfile
+                _currentProfile = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile
             Else
                 ' Any index other than 2 is stored directly, so it must equal the HostInputSource
                 ' value for that option.

@@ -139,7 +139,7 @@ Partial Public Class frmSVWizard
                         sharefolderInfo.SharedFolderName = sUNCPath
                         blnIncludeSubFolder = sharefolderInfo.IncludeSubFolders
                         intSubFolderLevel = sharefolderInfo.SubFolderLevel
-                        If NtfsSecurityReports.ReportHelpers.GetComputerNameFromUncPath(sUNCPath, strcomputer) = False Then
+                        If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(sUNCPath, strcomputer) = False Then
                             strcomputer = sUNCPath
                             strDescrip = " (All Shares)"
                         Else
@@ -193,18 +193,18 @@ Partial Public Class frmSVWizard
     ''' </summary>
     Private Sub ImportFolderPathsFromFile(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdImportFolderUNCPathFromFile.Click
         On Error GoTo ERR_HANDLER
-        MainForm.dlgCommonFileDialog.FileName = ""
-        MainForm.dlgCommonFileDialog.Filter = "Text And CSV Documents (*.txt,*.csv)| *.txt;*.csv"
+        MainForm.dlgOpenFile.FileName = ""
+        MainForm.dlgOpenFile.Filter = "Text And CSV Documents (*.txt,*.csv)| *.txt;*.csv"
         _importFilePath = String.Empty
-        If MainForm.dlgCommonFileDialog.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            _importFilePath = MainForm.dlgCommonFileDialog.FileName
+        If MainForm.dlgOpenFile.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+            _importFilePath = MainForm.dlgOpenFile.FileName
         End If
 
-        If Not NtfsSecurityReports.ReportHelpers.ISEmpty(_importFilePath) Then
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(_importFilePath) Then
             mobjProcessingDialog = New NtfsSecurityReports.ProgressDialogController()
             mobjProcessingDialog.DialogCaption = "Importing..."
             mobjProcessingDialog.DataCollectorObject = Me
-            mobjProcessingDialog.ProgressDialog = frmProgressDialog
+            mobjProcessingDialog.ProgressDialog = ProgressDialog
             mobjProcessingDialog.ShowDialog()
         End If
         Exit Sub
@@ -327,9 +327,9 @@ ERR_HANDLER:
         conn = Nothing
         rs = Nothing
         If ADConnectionManager.BackEndDatabase = 0 Then
-            strSQL = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & NtfsSecurityReports.ReportHelpers.Quotes("\\" & ServerName)
+            strSQL = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            strSQL = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts] where [ServerName]= " & NtfsSecurityReports.ReportHelpers.Quotes("\\" & ServerName)
+            strSQL = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
         End If
         If ADConnectionManager.BackEndDatabase = 0 Then
             conn = CreateObject("ADODB.Connection")

@@ -12,13 +12,13 @@ Namespace NtfsSecurityReports
 		''' <summary>
 		''' Set this before the form loads; the value is only read in AboutForm_Load.
 		''' </summary>
-		Public WriteOnly Property DialogButtonStyle() As AppConstants.DialogButton
-			Set(ByVal Value As AppConstants.DialogButton)
+		Public WriteOnly Property DialogButtonStyle() As NTFSSecurityManagementSuiteCommon.mVariables.DialogButtonStyleEnum
+			Set(ByVal Value As NTFSSecurityManagementSuiteCommon.mVariables.DialogButtonStyleEnum)
 				DefaultButton = Value
 			End Set
 		End Property
 		
-		Private DefaultButton As AppConstants.DialogButton
+		Private DefaultButton As NTFSSecurityManagementSuiteCommon.mVariables.DialogButtonStyleEnum
 		
 		Private Sub OnCloseClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdClose.Click
 			Me.Close()
@@ -31,8 +31,8 @@ Namespace NtfsSecurityReports
 		Private Sub cmdActivate_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdActivate.Click
 			' Both products are checked before the panel is rebuilt, because ShowLicenseInfo reads
 			' the shared license values after these calls.
-			StartupModule.CheckEval(True, "NTFS Security Auditor", "4.1.0")
-			StartupModule.CheckEval(True, "NTFS Security Manager", "3.1.0")
+			mGlob.CheckEval(True, "NTFS Security Auditor", "4.1.0")
+			mGlob.CheckEval(True, "NTFS Security Manager", "3.1.0")
 			ShowLicenseInfo()
 		End Sub
 		
@@ -60,10 +60,10 @@ Namespace NtfsSecurityReports
 			
 			' Any other value leaves the designer caption "Close" and its font unchanged. Whatever
 			' the caption, the click handler only closes the form.
-			If DefaultButton = AppConstants.DialogButton.DialogButtonClose Then
+			If DefaultButton = NTFSSecurityManagementSuiteCommon.mVariables.DialogButtonStyleEnum.DialogButtonClose Then
 				cmdClose.Text = "&Close"
 				cmdClose.Font = New Font(System.Windows.Forms.Control.DefaultFont, FontStyle.Regular)
-			ElseIf DefaultButton = AppConstants.DialogButton.DialogButtonStart Then 
+			ElseIf DefaultButton = NTFSSecurityManagementSuiteCommon.mVariables.DialogButtonStyleEnum.DialogButtonStart Then 
 				cmdClose.Text = StartCaption
 				cmdClose.Font = New Font(System.Windows.Forms.Control.DefaultFont, FontStyle.Bold)
 			End If
@@ -77,7 +77,7 @@ Namespace NtfsSecurityReports
 			txtLicenseInfo.Text = vbNullString
 			
 			'Program is not licensed
-			If (ReportHelpers.ISEmpty(Trim(gstrLicenseType))) Then
+			If (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(gstrLicenseType))) Then
 				strText = "Unable to retrieve license information from the license files." & vbCrLf & vbCrLf & "Please uninstall and reinstall the application or contact technical support at support@pelvera.example with the product name and version for more information."
 				AppendRegularText(txtLicenseInfo, strText)
 				
@@ -93,7 +93,7 @@ Namespace NtfsSecurityReports
 					' from Load or an earlier refresh.
 					cmdPurchase.Text = "&Purchase..."
 					
-				ElseIf gFennodexEvalType = FENNODEXEvalType.gFennodexEvalTypeLic Or gFennodexEvalType = FENNODEXEvalType.gFennodexEvalTypeLimited Then 
+				ElseIf gFennodexEvalType = FENNODEXEvalType.None Or gFennodexEvalType = FENNODEXEvalType.None Then 
 					
 					'For licensed version of the products
 					strText = "License Type: " & gstrLicenseDisplayName & vbCrLf & vbCrLf & "This product is licensed to: " & gstrCustomerName & vbCrLf & vbCrLf & gstrLicenseDescription
@@ -101,7 +101,7 @@ Namespace NtfsSecurityReports
 					cmdPurchase.Text = "&Upgrade..."
 					cmdPurchase.Tag = "http://www.pelvera.example"
 					
-				ElseIf gFennodexEvalType = FENNODEXEvalType.gFennodexEvalTypeNFRLic Then 
+				ElseIf gFennodexEvalType = FENNODEXEvalType.None Then 
 					strText = "You are on day" & Space(1)
 					AppendHighlightedText(txtLicenseInfo, strText, System.Drawing.Color.Black)
 					
@@ -125,7 +125,7 @@ Namespace NtfsSecurityReports
 					cmdPurchase.Text = "&Purchase..."
 					cmdPurchase.Tag = "http://www.pelvera.example"
 					
-				ElseIf gFennodexEvalType = FENNODEXEvalType.gFennodexEvalTypeEval Then 
+				ElseIf gFennodexEvalType = FENNODEXEvalType.Evaluation Then 
 					strText = "You are on day" & Space(1)
 					AppendHighlightedText(txtLicenseInfo, strText, System.Drawing.Color.Black)
 					
