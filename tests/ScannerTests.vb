@@ -51,6 +51,31 @@ Public Class ScannerTests
     End Sub
 
     <Fact>
+    Public Sub UserProfileTypedInTheWizardIsSavedAndReadBack()
+        Dim strData As String = Path.Combine(Path.GetTempPath(), "scanner-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(strData)
+        Dim objData As New DataHandler()
+        objData.GStr_Path = strData
+        Assert.True(objData.CheckDb("SavedUserProfile"))
+
+        Dim objInfo As New UserProfileInfo With {.DatabasePath = objData.DbName("SavedUserProfile"), .AppPath = strData}
+        Using frm As New frmAccountProfile(objInfo)
+            frm.Show()
+            Find(Of Button)(frm, "cmdNext").PerformClick()
+            Find(Of TextBox)(frm, "txtProfileName").Text = "Admins"
+            Find(Of TextBox)(frm, "txtSpecifyAccountName").Text = "BUILTIN\Administrators"
+            Find(Of Button)(frm, "cmdAddAccount").PerformClick()
+            Find(Of Button)(frm, "cmdFinish").PerformClick()
+            Assert.Equal(DialogResult.OK, frm.DialogResult)
+        End Using
+
+        Dim dctAccounts As New Dictionary(Of String, List(Of String))
+        Dim objProfile As New UserProfile With {.AppPath = strData}
+        Assert.True(objProfile.GetProfileDetails("Admins", dctAccounts))
+        Assert.Equal({"BUILTIN\Administrators"}, dctAccounts.Keys.ToArray())
+    End Sub
+
+    <Fact>
     Public Sub BadUncPathIsRefused()
         Using frm As New frmShareProfile(New ShareProfileInfo())
             Assert.False(frm.IsValidUNCPath("\\srv"))

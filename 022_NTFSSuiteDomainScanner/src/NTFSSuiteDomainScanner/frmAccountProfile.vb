@@ -14,10 +14,10 @@ Public Class frmAccountProfile
     Private WithEvents mNavigator As ExportWizardNavigator
     Private pnlViews As New Panel With {.Dock = DockStyle.Fill}
     Private pnlButtons As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .FlowDirection = FlowDirection.RightToLeft, .Height = 36}
-    Private WithEvents cmdCancel As New Button With {.Text = "Cancel"}
-    Private WithEvents cmdFinish As New Button With {.Text = "Finish"}
-    Private WithEvents cmdNext As New Button With {.Text = "Next >"}
-    Private WithEvents cmdBack As New Button With {.Text = "< Back"}
+    Private WithEvents cmdCancel As New Button With {.Name = "cmdCancel", .Text = "Cancel"}
+    Private WithEvents cmdFinish As New Button With {.Name = "cmdFinish", .Text = "Finish"}
+    Private WithEvents cmdNext As New Button With {.Name = "cmdNext", .Text = "Next >"}
+    Private WithEvents cmdBack As New Button With {.Name = "cmdBack", .Text = "< Back"}
 
     Public Sub New(ByVal objUserProfileInfo As UserProfileInfo)
         MyBase.New()
