@@ -191,6 +191,7 @@ Public Module mVariables
         ConMGRConnectionStatusUnknown = -1
         ConMGRConnectionStatusNotConnected = 0
         ConMGRConnectionStatusConnected = 1
+        ConMGRConnectionStatusCancelled = 2
     End Enum
 
     Public Enum ScanOptionEnum
