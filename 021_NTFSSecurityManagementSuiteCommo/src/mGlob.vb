@@ -609,7 +609,7 @@ Partial Public Module mGlob
 
 #End Region
 
-    Public Function CurrentPath(ByRef AStr_FileName As String, Optional ByVal IncludeBackSlash As Boolean = True) As String
+    Public Function CurrentPath(Optional ByRef AStr_FileName As String = "", Optional ByVal IncludeBackSlash As Boolean = True) As String
         If IncludeBackSlash Then
             ' A backslash is inserted only when the configured path lacks one, so "C:\Data" +
             ' "x.xml" and "C:\Data\" + "x.xml" both give "C:\Data\x.xml". If the configured path
