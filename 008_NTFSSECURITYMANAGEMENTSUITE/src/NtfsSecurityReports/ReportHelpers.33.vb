@@ -249,21 +249,21 @@ Partial Module ReportHelpers
             If CBool(IIf(strShowActionPane = "Y", True, False)) Then
                 ' Any mode other than 0 is treated as Specific, not just 1.
                 If intEnumMode = 0 Then
-                    ADConnectionManager.EnumerationMode = EnumMode.Licensed
+                    ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
                 Else
-                    ADConnectionManager.EnumerationMode = EnumMode.Specific
+                    ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration
                     ADConnectionManager.IsADDomainControllers = blnIsADDC
                     ADConnectionManager.IsADServers = blnIsADSrvs
                     ADConnectionManager.IsADWorkstations = blnIsADWstns
                 End If
 
-                If ADConnectionManager.EnumerationMode = EnumMode.Licensed Then
+                If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                     ' The form may not have been created yet, so every control access is guarded.
                     If frmConfigurationSettings IsNot Nothing Then
                         frmConfigurationSettings.rbLicensed.Checked = True
                     End If
 
-                ElseIf ADConnectionManager.EnumerationMode = EnumMode.Specific Then
+                ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
                     If frmConfigurationSettings IsNot Nothing Then
                         frmConfigurationSettings.rbSpecific.Checked = True
                     End If
@@ -280,16 +280,16 @@ Partial Module ReportHelpers
 
             Else
                 If intEnumMode = 0 Then
-                    ADConnectionManager.EnumerationMode = EnumMode.Licensed
+                    ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
                 Else
-                    ADConnectionManager.EnumerationMode = EnumMode.Specific
+                    ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration
                 End If
 
-                If ADConnectionManager.EnumerationMode = EnumMode.Licensed Then
+                If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                     If frmConfigurationSettings IsNot Nothing Then
                         frmConfigurationSettings.rbLicensed.Checked = True
                     End If
-                ElseIf ADConnectionManager.EnumerationMode = EnumMode.Specific Then
+                ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
                     If frmConfigurationSettings IsNot Nothing Then
                         frmConfigurationSettings.rbSpecific.Checked = True
                     End If

@@ -141,9 +141,9 @@ L1:     WriteToLog(Err.Number, Err.Description, "mGlob", "GetComputersInDomain_O
         ATTreeView.Refresh()
         LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32())
         Processing = True
-        If ADConnectionManager.EnumerationMode = EnumerationModes.ADSI Then
+        If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
             GetComputersInDomain_OnlyDC(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-        ElseIf ADConnectionManager.EnumerationMode = EnumerationModes.WMI Then
+        ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
             Str_DomainName = String.Empty
             If ABWithRoot And Not ANodeDomain Is Nothing Then
                 Str_DomainName = ANodeDomain.Text

@@ -210,10 +210,10 @@ L1:
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         'get computer list
 
-        If ADConnectionManager.EnumerationMode = EnumerationModes.msEnumerationSavedOption Then
+        If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
         'Only Dc
             GetCompInDomainOnlyDCForCombo(cboReference, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-        ElseIf ADConnectionManager.EnumerationMode = EnumerationModes.msEnumerationOnline Then
+        ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
             Dim ldomain As String = String.Empty
             Dim mStrProp As String = String.Empty
             If ABWithRoot And ANodeDomain IsNot Nothing Then

@@ -201,9 +201,9 @@ Err_GetComputersInDomain_OnlyWorkStations:
         Processing = True
         ' AD binding goes through the database enumeration path. Server binding checks binding
         ' options first. Any other mode only adds nodes.
-        If ADConnectionManager.EnumerationMode = eADBinding Then
+        If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
             Call GetComputersInDomainComboOnlyWorkStations(cboReference, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-        ElseIf ADConnectionManager.EnumerationMode = eServerBinding Then
+        ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
             Dim LStrDomain As String
             Dim LStrStatus As String
             LStrDomain = String.Empty

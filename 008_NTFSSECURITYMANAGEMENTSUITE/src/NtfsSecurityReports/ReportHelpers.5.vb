@@ -9,7 +9,7 @@ Partial Module ReportHelpers
         End If
 
     End Function
-    Public Function ValueOrDefault(ByVal AData As Object, ByRef AStr_Default As String) As Object
+    Public Function ValueOrDefault(ByVal AData As Object, Optional ByRef AStr_Default As String = "") As Object
         If IsDBNull(AData) Then
             Return AStr_Default
         Else

@@ -305,7 +305,7 @@ ErrorHandler:
 
         ' Processing stays True until this Sub finishes.
         Processing = True
-        If ADConnectionManager.EnumerationMode = ReportHelpers.Enumerate.xAD_Domain Then
+        If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
 
             If ModifyPermissions Then
                 PopulateComputersInDomain(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot, IsCompareACL, ModifyPermissions)
@@ -313,7 +313,7 @@ ErrorHandler:
                 PopulateComputersInDomain(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot, IsCompareACL, False)
             End If
 
-        ElseIf ADConnectionManager.EnumerationMode = ReportHelpers.Enumerate.xComputer_Group_Workgroup Then
+        ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
             Dim varGroupName As String = String.Empty
             Dim gbool As Boolean
 

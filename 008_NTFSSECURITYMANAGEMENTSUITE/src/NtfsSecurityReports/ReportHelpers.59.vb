@@ -205,9 +205,9 @@ Partial Module ReportHelpers
         Processing = True
         ' In Server mode, computers are enumerated directly. In Domain mode, the binding is
         ' checked first. Any other mode only shows the list already stored.
-        If ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationModes.Server Then
+        If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
             GetComputersInDomainForEnterPrise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-        ElseIf ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationModes.Domain Then
+        ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
             Dim lstrDomainName, lStrSQLTablesName As String
             lstrDomainName = String.Empty
             If ABWithRoot And (Not (ANodeDomain Is Nothing)) Then

@@ -239,11 +239,11 @@ Partial Module ReportHelpers
         If String.IsNullOrEmpty(DomainProfileName) Then
             ' Network browsing is used in NO_MODE and the directory in ACTIVE_DIRECTORY. Any other
             ' mode adds no domains.
-            If ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationType.NO_MODE Then
+            If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
 
                 GetDomains(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
 
-            ElseIf ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationType.ACTIVE_DIRECTORY Then
+            ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
 
                 ADConnectionManager.GetDomainsAD(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
             End If
@@ -283,11 +283,11 @@ Partial Module ReportHelpers
         ' processing a population request.
         Processing = True
 
-        If ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationType.NO_MODE Then
+        If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
 
             GetComputersInDomain(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
 
-        ElseIf ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationType.ACTIVE_DIRECTORY Then
+        ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
 
             Dim strdomainname As String = String.Empty
             ' The node text is the domain name only when a root is in use and a node was passed.
