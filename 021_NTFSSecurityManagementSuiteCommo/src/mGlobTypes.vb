@@ -257,6 +257,11 @@ Partial Public Module mGlob
         Return "PelveraNTFSSecurityManagementSuite"
     End Function
 
+    ''' <summary>The SQL Server database that holds the temporary (schedule-input) tables.</summary>
+    Public Function GetTempDBNameForSQL(ByVal DatabaseCreation As SQLDatabaseCreation) As String
+        Return GetDBNameForSQL(DatabaseCreation) & "Temp"
+    End Function
+
     ''' <summary>Runs a statement on an open Access (OLE DB) connection; False when it fails.</summary>
     Public Function ExecuteOLEDBQuery(ByVal SQLQuery As String, ByRef objcn As OleDb.OleDbConnection, Optional ByVal callingFunction As String = "") As Boolean
         Try
