@@ -302,11 +302,11 @@ Friend Class EventsReportForm
         grdReportData.DefaultCellStyle.WrapMode = DataGridViewTriState.True
         If _ReportID = AuditReportType.PermissionChange Then
             For intIndex As Integer = 0 To 5 Step 1
-                MergeSelectedRow(sender, intIndex, e)
+                App.GridViews.GridViewEnhancer.MergeSelectedRow(sender, intIndex, e)
             Next
         Else
             For intIndex As Integer = 0 To (grdReportData.ColumnCount - 1) Step 1
-                MergeSelectedRow(sender, intIndex, e)
+                App.GridViews.GridViewEnhancer.MergeSelectedRow(sender, intIndex, e)
             Next
         End If
     End Sub

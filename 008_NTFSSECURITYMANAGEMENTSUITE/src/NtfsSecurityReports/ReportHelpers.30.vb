@@ -407,7 +407,7 @@ Partial Module ReportHelpers
             ' The list is cleared first, so a failure part way through leaves it empty or partly
             ' filled.
             computerlist.Clear()
-            If GetDomainListForScanProfile(profilename, domainList, NetbiosList) Then
+            If ComputerBrowser.AppHelpers.GetDomainListForScanProfile(profilename, domainList, NetbiosList, CurrentPath(), CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")) Then
                 If domainList IsNot Nothing Then
                     Dim strdomain As Object
 
@@ -415,7 +415,7 @@ Partial Module ReportHelpers
 
                         Dim objlist As New Object
                         Dim objnetbioslist As New Object
-                        GetComputerListForScanProfile(profilename, strdomain, objlist, objnetbioslist)
+                        ComputerBrowser.AppHelpers.GetComputerListForScanProfile(profilename, strdomain, objlist, objnetbioslist, CurrentPath(), CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"))
                         Dim strComputerName As String
 
                         For Each strComputerName In objlist

@@ -339,14 +339,14 @@ Partial Module ReportHelpers
             ' the lookup fails.
             computerlist.Clear()
 
-            If GetDomainListForScanProfile(profilename, objComputer, objDomain) Then
+            If ComputerBrowser.AppHelpers.GetDomainListForScanProfile(profilename, objComputer, objDomain, CurrentPath(), CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")) Then
                 If Not objComputer Is Nothing Then
                     ' The domain names are read from objComputer, the first ByRef output of the
                     ' lookup.
                     For Each domin In objComputer
                         Dim lstcomputer = New Object()
                         Dim objNetType = New Object()
-                        GetComputerListForScanProfile(profilename, CType(domin, String), lstcomputer, objNetType)
+                        ComputerBrowser.AppHelpers.GetComputerListForScanProfile(profilename, CType(domin, String), lstcomputer, objNetType, CurrentPath(), CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"))
 
                         For Each computername As String In lstcomputer
                             ' The same domain and computer pair is added only once, even if

@@ -55,7 +55,7 @@ Partial Module ReportHelpers
             ' returns False, the profile is left with no saved computers.
             Call ZapSQLTable("[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & StrResName & "tblProfileComputerList]", strDatabaseName, "[Profile Name] = " & Quotes(strProfileName))
             If GetScanProfileType(strProfileName, ScanProfileType) Then
-                If GetComputerListForScanProfile(strProfileName, strDomainName, ComputerListArray, Nothing) = True Then
+                If ComputerBrowser.AppHelpers.GetComputerListForScanProfile(strProfileName, strDomainName, ComputerListArray, Nothing, CurrentPath(), CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")) = True Then
                     If IsNothing(ComputerListArray) = False Then
                         If OpenDBConnectionEx(DBCn, strDatabaseName) = True Then
                             ' The WHERE 1=2 filter opens an empty recordset whose only use is to

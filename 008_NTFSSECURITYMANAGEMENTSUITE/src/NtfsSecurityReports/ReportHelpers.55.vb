@@ -62,12 +62,12 @@ Partial Module ReportHelpers
 
                 str_ProfileName = obt_ProfileList(i_p)
 
-                If GetDomainListForScanProfile(str_ProfileName, arrObj_DomainList, colDomainList) Then
+                If ComputerBrowser.AppHelpers.GetDomainListForScanProfile(str_ProfileName, arrObj_DomainList, colDomainList, CurrentPath(), CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")) Then
                     If Not IsNothing(arrObj_DomainList) Then
 
                         For i_dom = 0 To UBound(arrObj_DomainList)
 
-                            If GetComputerListForScanProfile(str_ProfileName, arrObj_DomainList(i_dom), arrObj_ComputerList, colComputerList) Then
+                            If ComputerBrowser.AppHelpers.GetComputerListForScanProfile(str_ProfileName, arrObj_DomainList(i_dom), arrObj_ComputerList, colComputerList, CurrentPath(), CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")) Then
 
 
 

@@ -102,14 +102,14 @@ Partial Module ReportHelpers
                         TmpScanProfileName = TmpScanProfilesArr(ScanProfilesCnt)
 
                         'get this scan profile's domain name(s)
-                        If GetDomainListForScanProfile(TmpScanProfileName, TmpDomainsArr, TmpDomainName) Then
+                        If ComputerBrowser.AppHelpers.GetDomainListForScanProfile(TmpScanProfileName, TmpDomainsArr, TmpDomainName, CurrentPath(), CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")) Then
                             'check if scanprofile domain present
                             If Not IsNothing(TmpDomainsArr) Then
                                 'at least one scan profile domain entry present
                                 For DomainsCnt = 0 To UBound(TmpDomainsArr)
 
                                     'get this scan profile's domain's computer name(s)
-                                    If GetComputerListForScanProfile(TmpScanProfileName, TmpDomainsArr(DomainsCnt), TmpComputersArr, TmpComputerName) Then
+                                    If ComputerBrowser.AppHelpers.GetComputerListForScanProfile(TmpScanProfileName, TmpDomainsArr(DomainsCnt), TmpComputersArr, TmpComputerName, CurrentPath(), CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")) Then
                                         'chek if scanprofile computer present
                                         If Not IsNothing(TmpComputersArr) Then
                                             'at least one scan profile computer entry present
