@@ -126,7 +126,7 @@ Public Class frmCAPHistory
         '' Setting reference of this viewReporter form to nothing, when the form is unloaded
         ''
         FormUnLoadforViewReport()
-        StopMerge = False
+        mGlob.StopMerge = False
     End Sub
     ''
     '' find data from grid
@@ -154,12 +154,12 @@ Public Class frmCAPHistory
         Me.FromDatePicker.Value = Date.Now.ToShortDateString
         Me.ToDatePicker.Value = Date.Now.ToShortDateString
         initializedate()
-        SetToolBarButtonsImage(tbrTools, My.Forms.MainForm.img16by16)
+        mGlob.SetToolBarButtonsImage(tbrTools, My.Forms.MainForm.img16by16)
         isload = True
         Me.txtStatus.Text = "Loading data..."
         Me.StatusPanel.Visible = False
         dgvReportViewer.Columns.Clear()
-        GI_ActiveWindows = GI_ActiveWindows + 1
+        ReportHelpers.GI_ActiveWindows = ReportHelpers.GI_ActiveWindows + 1
 
         'To Manage the Size of the Form according to the Screen Resolution
         If My.Forms.MainForm.tmrAction.Enabled = True Then
@@ -275,12 +275,12 @@ Err_Handler:
         SearchData(strSearchKey, dgvReportViewer)
     End Sub
     Private Sub dgvReportViewer_CellPainting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellPaintingEventArgs) Handles dgvReportViewer.CellPainting
-        MergeSelectedRow(sender, 0, e)
+        App.GridViews.GridViewEnhancer.MergeSelectedRow(sender, 0, e)
         If (gblnSortColumn2 = True) Then
-            MergeSelectedRow(sender, 1, e)
+            App.GridViews.GridViewEnhancer.MergeSelectedRow(sender, 1, e)
         End If
         For iIndex As Integer = 1 To dgvReportViewer.ColumnCount
-            MergeSelectedRow(sender, iIndex, e)
+            App.GridViews.GridViewEnhancer.MergeSelectedRow(sender, iIndex, e)
         Next
         ' Runs for every painted cell. The last column fills the remaining width but never shrinks
         ' below 200 pixels.
@@ -411,7 +411,7 @@ Err_Handler:
         con.DataType = System.Type.GetType("System.String")
         reporttable.Columns.Add(con)
         oConnection3 = CreateObject("ADODB.Connection")
-        blnConnection3 = OpenConnection(oConnection3, GObj_DataHandler.DbName("ViewReport"))
+        blnConnection3 = mGlob.OpenConnection(oConnection3, GObj_DataHandler.DbName("ViewReport"))
         strTemp = objProcessingDlg.GetHiddenTextBoxText
 
         If VB.Left(strTemp, 1) = "C" Then
@@ -428,16 +428,16 @@ Err_Handler:
             If (SelectComboBox.Text = "Show All") Then
                 strQuery = "Select * from [tblCAPHistory] Where Date >=#" & strStartDate & "# And Date <=#" & strEndDate & "# ORDER BY Date DESC"
 
-                rs_Result = OpenRecordSet(rs_Object, strQuery, oConnection3, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
+                rs_Result = mGlob.OpenRecordSet(rs_Object, strQuery, oConnection3, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
             ElseIf (SelectComboBox.Text = "Apply CAP") Then
                 strQuery = "Select * from [tblCAPHistory] Where Date >=#" & strStartDate & "# And Date <=#" & strEndDate & "# And TaskName like '<Apply Central Access Policy>%' ORDER BY Date DESC"
-                rs_Result = OpenRecordSet(rs_Object, strQuery, oConnection3, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
+                rs_Result = mGlob.OpenRecordSet(rs_Object, strQuery, oConnection3, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
             ElseIf (SelectComboBox.Text = "Revoke CAP") Then
                 strQuery = "Select * from [tblCAPHistory] Where Date >=#" & strStartDate & "# And Date <=#" & strEndDate & "# And TaskName like '<Revoke Central Access Policy>%' ORDER BY Date DESC"
-                rs_Result = OpenRecordSet(rs_Object, strQuery, oConnection3, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
+                rs_Result = mGlob.OpenRecordSet(rs_Object, strQuery, oConnection3, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
             Else
                 strQuery = "Select * from [tblCAPHistory] Where Date >=#" & strStartDate & "# And Date <=#" & strEndDate & "# ORDER BY Date DESC"
-                rs_Result = OpenRecordSet(rs_Object, strQuery, oConnection3, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
+                rs_Result = mGlob.OpenRecordSet(rs_Object, strQuery, oConnection3, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
             End If
 
             If rs_Result Then
@@ -522,10 +522,10 @@ Err_Handler:
                     txtStatus.Text = "No Data Found"
                 End If
 
-                CloseRecordset(rs_Object, True)
+                mGlob.CloseRecordset(rs_Object, True)
             End If
 
-            CloseConnection(oConnection3)
+            mGlob.CloseConnection(oConnection3)
         End If
         If dgvReportViewer.Rows.Count = 0 Then
             DataNotFound()
@@ -644,7 +644,7 @@ Err_Handler:
         con.DataType = System.Type.GetType("System.Date ")
         reporttable.Columns.Add(con)
         oConnection2 = CreateObject("ADODB.Connection")
-        blnConnection2 = OpenConnection(oConnection2, GObj_DataHandler.DbName("ViewReport"))
+        blnConnection2 = mGlob.OpenConnection(oConnection2, GObj_DataHandler.DbName("ViewReport"))
         ' If the database cannot be opened, the pickers keep today's date set in the Load handler.
         If blnConnection2 Then
             oDbRs = CreateObject("ADODB.Recordset")
@@ -652,7 +652,7 @@ Err_Handler:
             ' Rows come back oldest first, so the first table row is the earliest entry and the
             ' last row is the newest.
             strsql = "Select Date from [tblCAPHistory] ORDER BY Date"
-            blnReturn = OpenRecordSet(oDbRs, strsql, oConnection2, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
+            blnReturn = mGlob.OpenRecordSet(oDbRs, strsql, oConnection2, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
             If blnReturn Then
 
                 While Not oDbRs.EOF
@@ -698,13 +698,13 @@ Err_Handler:
                     Me.ToDatePicker.Value = Date.Now.ToString("G", CultureInfo.InvariantCulture)
                 End If
 
-                CloseRecordset(oDbRs, True)
+                mGlob.CloseRecordset(oDbRs, True)
             Else
                 Me.FromDatePicker.Value = Date.Now.ToString("G", CultureInfo.InvariantCulture)
                 Me.ToDatePicker.Value = Date.Now.ToString("G", CultureInfo.InvariantCulture)
 
             End If
-            CloseConnection(oConnection2)
+            mGlob.CloseConnection(oConnection2)
 
         End If
 

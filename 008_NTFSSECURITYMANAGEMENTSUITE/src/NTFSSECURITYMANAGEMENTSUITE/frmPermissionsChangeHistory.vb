@@ -257,13 +257,13 @@ ErrHandler:
     ''' </summary>
     Private Sub cls_CellPainting(sender As Object, e As DataGridViewCellPaintingEventArgs) Handles dgvReportViewer.CellPainting
 
-        MergeSelectedRow(sender, 0, e)
+        App.GridViews.GridViewEnhancer.MergeSelectedRow(sender, 0, e)
         If gblnSortColumn2 Then
-            MergeSelectedRow(sender, 1, e)
+            App.GridViews.GridViewEnhancer.MergeSelectedRow(sender, 1, e)
         End If
         Dim index As Integer
         For index = 1 To dgvReportViewer.ColumnCount
-            MergeSelectedRow(sender, index, e)
+            App.GridViews.GridViewEnhancer.MergeSelectedRow(sender, index, e)
         Next
         dgvReportViewer.Columns(dgvReportViewer.Columns.Count - 1).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
         dgvReportViewer.Columns(dgvReportViewer.Columns.Count - 1).MinimumWidth = 200

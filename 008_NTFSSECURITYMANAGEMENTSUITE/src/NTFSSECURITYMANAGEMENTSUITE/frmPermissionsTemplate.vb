@@ -408,7 +408,7 @@ lblError:
             For Each pTable As String In arrTableNames
                 ' Access keeps these tables in PermissionManager.dat under the current path. SQL
                 ' Server uses the same names prefixed with "PermissionManager".
-                If ADConnectionManager.BackEndDatabase = BackEndSupport.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.DeleteTableRows(pTable,
                            mGlob.CurrentPath("PermissionManager" & ".dat", True),
                            "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(SearchName))
@@ -452,7 +452,7 @@ lblError:
                                                           "tblRevokeSelectedPermissions", "tblRevokeAccountEnumerationInfo"
                                                          }
             For Each pTable As String In arrTableNames
-                If ADConnectionManager.BackEndDatabase = BackEndSupport.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.DeleteTableRows(pTable,
                            mGlob.CurrentPath("PermissionManager" & ".dat", True),
                            "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(SearchName))
@@ -491,7 +491,7 @@ lblError:
                                                          "tblGrantAccountEnumerationInfo", "tblGrantSearchReports",
                                                          "tblGrantSelectedPermissions"}
             For Each pTable As String In arrTableNames
-                If ADConnectionManager.BackEndDatabase = BackEndSupport.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.DeleteTableRows(pTable,
                            mGlob.CurrentPath("PermissionManager" & ".dat", True),
                            "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(SearchName))
@@ -590,21 +590,21 @@ lblError:
         Dim lrblnRecordsetOpened As Boolean = False
         Dim COunter As Integer = 0
         Dim tableResName As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = BackEndSupport.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConnection = CreateObject("ADODB.Connection")
             lrblnConnectionopened = ReportHelpers.OpenConnection(objConnection, StartupModule.GObj_DataHandler.DbName("ViewReport"))
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndSupport.SQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             lrblnConnectionopened = ReportHelpers.OpenDBConnectionEx(objConnection, StartupModule.GObj_DataHandler.SingleSQLDbName("ViewReport"))
             tableResName = StartupModule.GObj_DataHandler.GetTableResName("ViewReport")
         End If
         If lrblnConnectionopened Then
-            If ADConnectionManager.BackEndDatabase = BackEndSupport.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 larrSearchListSource = CreateObject("ADODB.Recordset")
                 ' Access reads tblViewReport directly; SQL Server prefixes the table name with the
                 ' value from GetTableResName.
                 lstrSQL = "Select * from [tblViewReport] Where TaskName like '<Copy Permissions>%' ORDER BY Date"
                 lrblnRecordsetOpened = (ReportHelpers.OpenRecordSet(larrSearchListSource, lstrSQL, objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly))
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndSupport.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 lstrSQL = "Select * from [" & tableResName & "tblViewReport] Where TaskName like '<Copy Permissions>%' ORDER BY Date"
                 lrblnRecordsetOpened = (mGlob.OpenRecordsetEx(objConnection, larrSearchListSource, lstrSQL))
             End If
@@ -620,14 +620,14 @@ lblError:
                 Loop
                 Return True
             Else
-                If ADConnectionManager.BackEndDatabase = BackEndSupport.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(larrSearchListSource, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(larrSearchListSource)
                 End If
             End If
         End If
-        If ADConnectionManager.BackEndDatabase = BackEndSupport.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ReportHelpers.CloseConnection(objConnection)
         Else
             ReportHelpers.CloseDBConnectionEx(objConnection)
@@ -1269,7 +1269,7 @@ lblError:
                                                          "tblCopyAccountIndex",
                                                          "tblCopyCheckedAccounts"}
             For Each pTable As String In arrTableNames
-                If ADConnectionManager.BackEndDatabase = BackEndSupport.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.DeleteTableRows(pTable,
                            mGlob.CurrentPath("PermissionManager" & ".dat", True),
                            "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(SearchName))

@@ -207,7 +207,7 @@ Public Class frmPowerSearchReports
 		Call FormUnLoad()
 		' StopMerge is a shared flag; it is reset after unloading so its value does not carry into
 		' the next window.
-		StopMerge = False
+		mGlob.StopMerge = False
     End Sub
     Private Sub frmBuiltinReports_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         'Procedure :   frmBuiltinReports_KeyDown
@@ -251,13 +251,13 @@ Public Class frmPowerSearchReports
         ' it is used here without a check.
         Me.Text = "Power Search Reports - " & gobjBuiltinReportSelectionInfo.SearchReportName
 
-        Call SetToolBarButtonsImage(tbrTools, MainForm.img16by16)
+        Call mGlob.SetToolBarButtonsImage(tbrTools, MainForm.img16by16)
         Me.ReportNameTextBox.Text = gobjBuiltinReportSelectionInfo.SearchReportName
         Me.StatusPanel.Visible = False
         ' Removes the two placeholder designer columns; the real columns come from the collected
         ' data.
         Me.Grd1.ColumnCount = 0
-        GI_ActiveWindows = GI_ActiveWindows + 1
+        ReportHelpers.GI_ActiveWindows = ReportHelpers.GI_ActiveWindows + 1
 
         ' Runs the resize logic once so the main form's cancelled flag matches this window as soon
         ' as it opens.
@@ -515,13 +515,13 @@ PROC_ERR:
     Private Sub Grd1_CellPainting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellPaintingEventArgs) Handles Grd1.CellPainting
         ' Runs for every painted cell. Column 0 is always merged, column 1 only while
         ' gblnSortColumn2 is set, and every column for search reports.
-        MergeSelectedRow(CType(sender, DataGridView), 0, e)
+        App.GridViews.GridViewEnhancer.MergeSelectedRow(CType(sender, DataGridView), 0, e)
         If gblnSortColumn2 = True Then
-            MergeSelectedRow(CType(sender, DataGridView), 1, e)
+            App.GridViews.GridViewEnhancer.MergeSelectedRow(CType(sender, DataGridView), 1, e)
         End If
         If gobjBuiltinReportSelectionInfo.IsSearchReport = True Then
             For index = 1 To Grd1.ColumnCount
-                MergeSelectedRow(CType(sender, DataGridView), index, e)
+                App.GridViews.GridViewEnhancer.MergeSelectedRow(CType(sender, DataGridView), index, e)
             Next
         End If
         ' Reapplied on each paint, so the last column fills the remaining width with at least 200
@@ -693,15 +693,15 @@ l_err:
 
             cn = CreateObject("ADODB.Connection")
             rs = CreateObject("ADODB.Recordset")
-            If OpenConnection(cn, CurrentPath("PowerSearch.dat", True)) Then
-                If OpenRecordSet(rs, SQLStmt, cn, CursorTypes.adOpenForwardOnly, LockTypes.adLockBatchOptimistic) Then
+            If mGlob.OpenConnection(cn, CurrentPath("PowerSearch.dat", True)) Then
+                If mGlob.OpenRecordSet(rs, SQLStmt, cn, CursorTypes.adOpenForwardOnly, LockTypes.adLockBatchOptimistic) Then
                     If Not rs.Eof Then
                         strStatus = rs("ReportStatus").value
                     End If
                 End If
-                Call CloseRecordset(rs, True)
+                Call mGlob.CloseRecordset(rs, True)
             End If
-            Call CloseConnection(cn)
+            Call mGlob.CloseConnection(cn)
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
             If OpenDBConnectionEx(cn, ADConnectionManager.GetSQLDBName()) Then
                 strStatus = String.Empty
@@ -722,8 +722,8 @@ L_EXIT:
         ' This runs after both normal and error exits, so on the normal path the file-database
         ' connection and recordset are closed a second time.
         If ADConnectionManager.BackEndDatabase = 0 Then
-            If Not (cn Is Nothing) Then Call CloseConnection(cn)
-            If Not (rs Is Nothing) Then Call CloseRecordset(rs, True)
+            If Not (cn Is Nothing) Then Call mGlob.CloseConnection(cn)
+            If Not (rs Is Nothing) Then Call mGlob.CloseRecordset(rs, True)
         End If
 
         Exit Sub

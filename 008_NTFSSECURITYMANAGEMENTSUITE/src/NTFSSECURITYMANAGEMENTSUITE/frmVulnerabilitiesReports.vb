@@ -348,7 +348,7 @@ Public Class frmVulnerabilitiesReports
     Private Sub Grd_CellPainting(sender As Object, e As DataGridViewCellPaintingEventArgs) Handles Grd1.CellPainting
         Try
             For i As Integer = 0 To Grd1.ColumnCount - 1
-                ReportHelpers.MergeSelectedRow(sender, i, e)
+                App.GridViews.GridViewEnhancer.MergeSelectedRow(sender, i, e)
             Next
 
             Grd1.Columns(Grd1.Columns.Count - 1).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
