@@ -102,6 +102,10 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
             CB.Items(Index) = WithData(CB.Items(Index), ItemData)
         End Sub
 
+        Public Sub SetItemString(ByVal LB As ListBox, ByVal Index As Integer, ByVal Item As String)
+            LB.Items(Index) = WithData(Item, ItemData(LB.Items(Index)))
+        End Sub
+
         Public Function GetItemString(ByVal LB As ListBox, ByVal Index As Integer) As String
             Return LB.Items(Index).ToString()
         End Function
