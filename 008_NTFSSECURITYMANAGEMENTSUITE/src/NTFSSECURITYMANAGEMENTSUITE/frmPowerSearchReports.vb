@@ -703,7 +703,7 @@ l_err:
             End If
             Call mGlob.CloseConnection(cn)
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            If OpenDBConnectionEx(cn, ADConnectionManager.GetSQLDBName()) Then
+            If mGlob.OpenDBConnectionEx(cn, ADConnectionManager.GetSQLDBName()) Then
                 strStatus = String.Empty
                 ' On the SQL back end, the status table name is the configured table prefix
                 ' followed by PowerSearchtblStatus.
@@ -713,9 +713,9 @@ l_err:
                         strStatus = rs("ReportStatus").value
                     End If
                 End If
-                Call CloseRecordsetEx(rs)
+                Call mGlob.CloseRecordsetEx(rs)
             End If
-            Call CloseDBConnectionEx(cn)
+            Call mGlob.CloseDBConnectionEx(cn)
         End If
 L_EXIT:
 

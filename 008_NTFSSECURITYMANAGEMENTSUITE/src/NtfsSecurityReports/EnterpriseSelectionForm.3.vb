@@ -149,9 +149,9 @@ Partial Friend Class EnterpriseSelectionForm
                             End If
                             ' The backend decides which apply routine runs. For any other backend
                             ' value no profile is applied, but the dialog still closes.
-                            If ADConnectionManager.BackEndDatabase = ADConnectionManagerment.SFCPMS Then
+                            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                 ApplyScanProfileToSelectedReports(tvwApplyToReports, _hostInputOption, strScanProfileName, HostInputOptionFromScanProfile)
-                            ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManagerment.PolicyConsole Then
+                            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                                 ApplyScanProfileToSchedules(tvwApplyToReports, _hostInputOption, strScanProfileName, HostInputOptionFromScanProfile)
                             End If
                         End If
@@ -170,9 +170,9 @@ Partial Friend Class EnterpriseSelectionForm
                                 MsgBox("Unable to retrive profile type for " & Quotes(strScanProfileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
                                 Exit Sub
                             End If
-                            If ADConnectionManager.BackEndDatabase = ADConnectionManagerment.SFCPMS Then
+                            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                 ApplyScanProfileToSelectedReports(tvwApplyToReports, _hostInputOption, strScanProfileName, HostInputOptionFromScanProfile)
-                            ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManagerment.PolicyConsole Then
+                            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                                 ApplyScanProfileToSchedules(tvwApplyToReports, _hostInputOption, strScanProfileName, HostInputOptionFromScanProfile)
                             End If
                         End If

@@ -87,7 +87,7 @@ Partial Friend Class frmEnterpriseWithShares
         Dim blnErrStatus As Boolean = False
         Dim clsProfileRef As New NTFSSuiteDomainScanner.ScanProfile
         With clsProfileRef
-            If .Initialize(NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(), NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")) = True Then
+            If .Initialize(NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(), NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), "") = True Then
                 blnErrStatus = clsProfileRef.GetProfileComputerList(strProfileName, strDomainName, varComputerList, varEntriesRead)
             End If
         End With
@@ -109,7 +109,7 @@ l1:
         Dim blnErrStatus As Boolean = False
         Dim clsProfileRef As New NTFSSuiteDomainScanner.ScanProfile
         With clsProfileRef
-            If .Initialize(NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(), NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")) = True Then
+            If .Initialize(NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(), NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), "") = True Then
                 blnErrStatus = clsProfileRef.GetProfileDomainList(strProfileName, varDomainList, varEntriesRead)
             End If
         End With

@@ -404,11 +404,11 @@ LoadErrHandler:
             End If
         End If
 
-        If gCurrentAction = SearchInfo.PowerExportActionEnum.ServerDomains Then
+        If gCurrentAction = SearchInfo.PowerExportActionEnum.PowerExportActionDefaultHostSelection Then
 
             ShowScanProfileOption(GStr_Table, gstrTaskName, gblnIsForSchdule, gstrReportID, mblnIsOnlyDomainReport, GStr_DBResName)
 
-        ElseIf gCurrentAction = SearchInfo.PowerExportActionEnum.Folders Then
+        ElseIf gCurrentAction = SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection Then
 
             ShowSharedFolderPermScanProfileOption(GStr_Table, gstrTaskName, gstrReportID, GStr_DBResName)
 
@@ -420,7 +420,7 @@ LoadErrHandler:
             Me.chkIncludeMembership.CheckState = IIf(blnIncludeMembership = True, CheckState.Checked, CheckState.Unchecked)
             Me.chkIncludeSid.CheckState = IIf(blnIncludeSid = True, CheckState.Checked, CheckState.Unchecked)
 
-        ElseIf gCurrentAction = SearchInfo.PowerExportActionEnum.Accounts Then
+        ElseIf gCurrentAction = SearchInfo.PowerExportActionEnum.PowerExportActionUserAndGroupSelection Then
 
             ShowAccountsOption(GStr_Table, gstrTaskName, gstrReportID, GStr_DBResName)
 
@@ -456,9 +456,9 @@ LoadErrHandler:
 
         chkHideIdenticalPermissions.Image = MainForm.img16by16.Images.Item("checked")
 
-        If gCurrentAction = SearchInfo.PowerExportActionEnum.ServerDomains Then
+        If gCurrentAction = SearchInfo.PowerExportActionEnum.PowerExportActionDefaultHostSelection Then
             Me.Text = "Selected Servers/Domains"
-        ElseIf gCurrentAction = SearchInfo.PowerExportActionEnum.Folders Then
+        ElseIf gCurrentAction = SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection Then
             Me.Text = "Selected shared folders"
             ' Only folder and file object types change the label; any other type keeps the
             ' designer text.
@@ -479,7 +479,7 @@ LoadErrHandler:
             cmdClose.Top = CInt(VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(chkHideIdenticalPermissions.Top) + VB6.PixelsToTwipsY(chkHideIdenticalPermissions.Height) + 200))
             Me.Height = CInt(VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(cmdClose.Top) + VB6.PixelsToTwipsY(cmdClose.Height) + Me.intDiffHeight + 60))
 
-        ElseIf gCurrentAction = SearchInfo.PowerExportActionEnum.Accounts Then
+        ElseIf gCurrentAction = SearchInfo.PowerExportActionEnum.PowerExportActionUserAndGroupSelection Then
             Me.Text = "Selected user/group accounts"
         End If
 

@@ -96,7 +96,7 @@ Partial Friend Class RevokePermissionWizard
         _searchInfo.OperationMode = True
         _searchInfo.ReportName = _permissionManagerInfo.ReportKey
 
-        _searchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.SelectedHost
+        _searchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PowerExportActionDefaultHostSelection
         If _permissionManagerInfo.ReportKey = "Report213" Or _permissionManagerInfo.ReportKey = "Report222" Or _permissionManagerInfo.ReportKey = "Report211" Or _permissionManagerInfo.ReportKey = "Report213" Or _permissionManagerInfo.ReportKey = "Report214" Then
             _searchInfo.EnumObjectType = FSObjectType.File
         Else
@@ -155,7 +155,7 @@ Partial Friend Class RevokePermissionWizard
             _searchInfo.TempReportName = TempReportName
         End If
         _searchInfo.EnumObjectType = "Reports-Enumeration-Shares"
-        _searchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.SelectedHost
+        _searchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PowerExportActionDefaultHostSelection
         Dim objSharesByServer As New NTFSSECURITYMANAGEMENTSUITE.frmShareFolderSelection
         objSharesByServer.OBJReportInfo = _searchInfo
         retCode = objSharesByServer.ShowDialog()
