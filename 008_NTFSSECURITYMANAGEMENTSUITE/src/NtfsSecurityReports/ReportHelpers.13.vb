@@ -55,12 +55,12 @@ Partial Module ReportHelpers
 
         ' The category checks run whatever the task type. For example, a standard task with the
         ' permissions category ends with blnIsStandardTask and blnPermissionsScan both True.
-        If (ScheduledTaskInfo.ScheduledReportCategory = ReportCategories.BuiltinReportCategory_PERMISSIONS_REPORTS) Then
+        If (ScheduledTaskInfo.ScheduledReportCategory = ReportWizardForm.ReportCategories.BuiltinReportCategory_PERMISSIONS_REPORTS) Then
             blnPermissionsScan = True
             blnDomainUserScan = False
         End If
 
-        If (ScheduledTaskInfo.ScheduledReportCategory = ReportCategories.BuiltinReportCategory_DOMAIN_USER_RESOURCE_REPORTS) Then
+        If (ScheduledTaskInfo.ScheduledReportCategory = ReportWizardForm.ReportCategories.BuiltinReportCategory_DOMAIN_USER_RESOURCE_REPORTS) Then
             blnDomainUserScan = True
         End If
 

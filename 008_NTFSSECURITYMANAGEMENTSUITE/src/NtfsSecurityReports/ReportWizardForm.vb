@@ -4,6 +4,14 @@ Namespace NtfsSecurityReports
     <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> Partial Friend Class ReportWizardForm
         Inherits System.Windows.Forms.Form
 
+        ''' <summary>The category of a scheduled built-in report task (ScheduledReportCategory).</summary>
+        Public Enum ReportCategories
+            BuiltinReportCategory_Unknown = 0
+            BuiltinReportCategory_DOMAIN_USER_RESOURCE_REPORTS = 1
+            BuiltinReportCategory_PERMISSIONS_REPORTS = 2
+            SECURITY_VULNERABILITIES_PERMISSIONS_REPORTS = 3
+        End Enum
+
         'Required by the Windows Form Designer
         Private Components As System.ComponentModel.IContainer
         ''' <summary>
