@@ -21,7 +21,7 @@ Partial Friend Class MainForm
         Dim objReportSelectionInfo As NTFSSECURITYMANAGEMENTSUITE.BuiltinReportSelectionInfo = Nothing
         Dim objBRNew As AuditInfoSelection = Nothing
         Dim objFrmDACWizardAudit As NTFSSECURITYMANAGEMENTSUITE.frmDACWizardForPermission = Nothing
-        Dim objfrmBuiltinReport As NTFSSECURITYMANAGEMENTSUITE.frmBuiltinReport = Nothing
+        Dim objfrmBuiltinReport As NTFSSECURITYMANAGEMENTSUITE.frmManagerReport = Nothing
 
         Try
             objBRNew = New AuditInfoSelection
@@ -64,7 +64,7 @@ Partial Friend Class MainForm
             objFrmDACWizardAudit.ShowDialog()
             objFrmDACWizardAudit = Nothing
             If objReportSelectionInfo.IsDialogCancelled = False Then
-                objfrmBuiltinReport = New NTFSSECURITYMANAGEMENTSUITE.frmBuiltinReport
+                objfrmBuiltinReport = New NTFSSECURITYMANAGEMENTSUITE.frmManagerReport
                 objfrmBuiltinReport.BRSelectionInfoObject = objReportSelectionInfo
                 objfrmBuiltinReport.MdiParent = Me
                 objfrmBuiltinReport.Show()

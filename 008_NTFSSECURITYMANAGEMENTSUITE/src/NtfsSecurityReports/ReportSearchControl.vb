@@ -12,6 +12,9 @@ Namespace NtfsSecurityReports
 Friend Class ReportSearchControl
     Inherits System.Windows.Forms.Control
 
+    ''' <summary>A status update marshalled to the control's thread through Invoke.</summary>
+    Private Delegate Sub StatusCallback()
+
     ''' <summary>
     ''' Passed as the file name to the log and to Database.ExecuteQuery.
     ''' </summary>
