@@ -226,6 +226,15 @@ Partial Friend Class GrantPermissionWizard
     Private _isAllDomains As Boolean
     Private _isSingleDomain As Boolean
     Private _permissionInfo As PermissionManagerinfo
+    ''' <summary>The selection the main window hands in and reads back once the dialog closes.</summary>
+    Public WriteOnly Property ManagerSelectionInfoObject() As PermissionManagerinfo
+        Set(ByVal value As PermissionManagerinfo)
+            _permissionInfo = value
+        End Set
+    End Property
+    Public Property IsInputFromActionPane As Boolean
+    Public Property IsSearchLoaded As Boolean
+    Public Property SearchReportName As String = String.Empty
     Private _searchInfo As SearchInfo
     Private _isSearching As Boolean
     Private _searchText As String

@@ -244,6 +244,16 @@ Namespace NtfsSecurityReports
         Private _isCancelled As Boolean
         Private _isCompleted As Boolean
         Private _permissionManagerInfo As NTFSSecurityManagementSuiteCommon.PermissionManagerinfo
+        ''' <summary>The selection the main window hands in and reads back once the dialog closes.</summary>
+        Public WriteOnly Property ManagerSelectionInfoObject() As NTFSSecurityManagementSuiteCommon.PermissionManagerinfo
+            Set(ByVal value As NTFSSecurityManagementSuiteCommon.PermissionManagerinfo)
+                _permissionManagerInfo = value
+            End Set
+        End Property
+        Public Property IsInputFromActionPane As Boolean
+        Public Property IsSearchLoaded As Boolean
+        Public Property SearchReportName As String = String.Empty
+        Public Property TempReportName As String = String.Empty
         Private _searchInfo As NTFSSecurityManagementSuiteCommon.SearchInfo
         Private _isDirty As Boolean
         Private _statusText As String
