@@ -633,12 +633,12 @@ Err_Here:
     ''' </summary>
     Private Sub Grd1_CellPainting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellPaintingEventArgs) Handles Grd1.CellPainting
 
-        MergeSelectedRow(sender, 0, e)
-        If gblnSortColumn2 Then MergeSelectedRow(sender, 1, e)
+        App.GridViews.GridViewEnhancer.MergeSelectedRow(sender, 0, e)
+        If gblnSortColumn2 Then App.GridViews.GridViewEnhancer.MergeSelectedRow(sender, 1, e)
 
         For i As Integer = 1 To Grd1.ColumnCount
 
-            MergeSelectedRow(sender, i, e)
+            App.GridViews.GridViewEnhancer.MergeSelectedRow(sender, i, e)
 
 
         Next

@@ -463,7 +463,7 @@ Err_Routine:
 
     Private Sub PromptCredentialsAndCollect(ByVal lstServers As List(Of String), ByVal blnIsRefresh As Boolean)
         Dim dlgResult As DialogResult
-        Dim objEnumerator As NTFSAuditorManager.Enumerator
+        Dim objEnumerator As NTFSChangeAuditorAnalyser.Enumerator
         Dim lstCredentials As List(Of DomainUserNameandPasswordInfo)
         Dim strServers() As String = Nothing
         lstCredentials = New List(Of DomainUserNameandPasswordInfo)
@@ -472,7 +472,7 @@ Err_Routine:
         ' status rows are found on the next load.
         GObj_DataHandler.GStr_Resource = "Reports"
         GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
-        objEnumerator = New NTFSAuditorManager.Enumerator
+        objEnumerator = New NTFSChangeAuditorAnalyser.Enumerator
         objEnumerator.GObj_DataHandler = GObj_DataHandler
         If lstServers IsNot Nothing Then
             If lstServers.Count > 0 Then

@@ -345,14 +345,14 @@ Partial Friend Class RevokePermissionWizard
     Private Sub PrepareEnumerationTables(ByVal Colls As List(Of String))
         ' j is Short, so more than 32767 servers overflows.
         Dim j As Short
-        Dim objUserGroupEnumerator As NTFSAuditorManager.Enumerator
+        Dim objUserGroupEnumerator As NTFSChangeAuditorAnalyser.Enumerator
         Dim Server As String
         Dim strServerTemp As String
         Dim strAllowedServers() As String = Nothing
         strServerTemp = String.Empty
         GObj_DataHandler.GStr_Resource = "Reports"
         GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
-        objUserGroupEnumerator = New NTFSAuditorManager.Enumerator
+        objUserGroupEnumerator = New NTFSChangeAuditorAnalyser.Enumerator
         objUserGroupEnumerator.GObj_DataHandler = GObj_DataHandler
         j = 0
         If Colls.Count > 0 Then

@@ -417,7 +417,7 @@ Namespace NtfsSecurityReports
         ''' </summary>
         Private Sub CollectPrincipalAccounts(ByVal serverName As String)
             Dim index As Short
-            Dim accountEnumerator As NTFSAuditorManager.Enumerator
+            Dim accountEnumerator As NTFSChangeAuditorAnalyser.Enumerator
             Dim hostName As String
             Dim hostNames() As String = Nothing
 
@@ -426,7 +426,7 @@ Namespace NtfsSecurityReports
                 StartupModule.GObj_DataHandler.GStr_Resource = "Power Search"
                 StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
 
-                accountEnumerator = New NTFSAuditorManager.Enumerator
+                accountEnumerator = New NTFSChangeAuditorAnalyser.Enumerator
                 accountEnumerator.GObj_DataHandler = StartupModule.GObj_DataHandler
 
                 index = 0
