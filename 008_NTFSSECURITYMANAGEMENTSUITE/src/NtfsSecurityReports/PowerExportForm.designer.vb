@@ -1736,5 +1736,6 @@ Partial Class PowerExportForm
         Me.ResumeLayout(False)
 
     End Sub
+    Friend WithEvents ToolTip3 As System.Windows.Forms.ToolTip
 End Class
 End Namespace

@@ -2518,5 +2518,6 @@ Partial Friend Class RevokePermissionWizard
 
     End Sub
 
+    Friend WithEvents AddServer As System.Windows.Forms.Button
 End Class
 End Namespace
