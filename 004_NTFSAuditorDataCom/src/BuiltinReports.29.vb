@@ -12,9 +12,6 @@ Imports System.Security.AccessControl
 Partial Public Class BuiltinReports
 
 #Region "***General constants***"
-                     NOTINHERITED As String = "NI",
-                     YES As String = "Yes", NO As String = "No", ALLOW_ONLY As String = "Allow",
-                     DENY_ONLY As String = "Deny"
 
 #End Region
 

@@ -309,10 +309,10 @@ Partial Public Class BuiltinReports
         Try
 
             'Data Flow Block
-            go = New BufferBlock(Of q.qtkZx)(New DataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount})
+            go = New BufferBlock(Of FolderPipeline.FolderWorkItem)(New DataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount})
 
             'Action Block
-            ku2yQZ = New ActionBlock(Of q.qtkZx)(AddressOf ow, New ExecutionDataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
+            ku2yQZ = New ActionBlock(Of FolderPipeline.FolderWorkItem)(AddressOf ow, New ExecutionDataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
 
             'Dataflow Link
             go.LinkTo(ku2yQZ, New DataflowLinkOptions With {.PropagateCompletion = True})
@@ -324,7 +324,7 @@ Partial Public Class BuiltinReports
         End Try
     End Sub
 
-    Private Function TraverseFileDetailsForPowerSearch(ByVal objEffectivePermission As q.qtkZx) As System.Threading.Tasks.Task
+    Private Function TraverseFileDetailsForPowerSearch(ByVal objEffectivePermission As FolderPipeline.FolderWorkItem) As System.Threading.Tasks.Task
 
         Try
 

@@ -255,7 +255,7 @@ Partial Public Class BuiltinReports
         End Try
     End Sub
 
-    Private Function TraverseFolderDetails(ByVal arg As HfayH.q.qtkZx) As Task
+    Private Function TraverseFolderDetails(ByVal arg As FolderPipeline.FolderWorkItem) As Task
         Try
             If Not (IsNothing(arg)) Then
                 kx(arg.ServerName, arg.FolderName, arg.blnHidePerm, arg.DomainName)

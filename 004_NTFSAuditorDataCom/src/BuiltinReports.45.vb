@@ -29,8 +29,8 @@ Partial Public Class BuiltinReports
     ''' Items posted here flow on to gr once LinkToShareFolderFileDetails has linked the two
     ''' blocks.
     ''' </summary>
-    Private eg5ivZ As BufferBlock(Of HfayH.q.qtkZx)
-    Private gr As ActionBlock(Of HfayH.q.qtkZx)
+    Private eg5ivZ As BufferBlock(Of FolderPipeline.FolderWorkItem)
+    Private gr As ActionBlock(Of FolderPipeline.FolderWorkItem)
 
     ''' <summary>
     ''' Inserts one permission row into StoreTable. SecFolderPath receives the path produced by
@@ -329,7 +329,7 @@ Partial Public Class BuiltinReports
     ' Procedure:    LinkToShareFolderDetailsAsync
     ' Description:  LinkTo Share Folder Details
     '**************************************************************************************************
-    Private Function LinkToShareFolderDetailsAsync(oFolderDetails As HfayH.q.qtkZx) As Task
+    Private Function LinkToShareFolderDetailsAsync(oFolderDetails As FolderPipeline.FolderWorkItem) As Task
         ' A Nothing item is skipped.
         Try
             'File is not nothing
@@ -355,10 +355,10 @@ Partial Public Class BuiltinReports
             ' Both blocks are bounded to Environment.ProcessorCount. On 8 cores, for example,
             ' up to 8 items wait in eg5ivZ, 8 wait in gr and 8 run at once. When the buffer is
             ' full, SendAsync waits and Post returns False.
-            eg5ivZ = New BufferBlock(Of HfayH.q.qtkZx)(New DataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount})
+            eg5ivZ = New BufferBlock(Of FolderPipeline.FolderWorkItem)(New DataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount})
             ' With MaxDegreeOfParallelism above 1 the handler runs on several threads at once,
             ' so any field it touches is shared between them.
-            gr = New ActionBlock(Of HfayH.q.qtkZx)(New Func(Of HfayH.q.qtkZx, Task)(AddressOf LinkToShareFolderFileDetailsAsync), New ExecutionDataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
+            gr = New ActionBlock(Of FolderPipeline.FolderWorkItem)(New Func(Of FolderPipeline.FolderWorkItem, Task)(AddressOf LinkToShareFolderFileDetailsAsync), New ExecutionDataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
             ' PropagateCompletion lets Complete on eg5ivZ complete gr after gr has drained,
             ' and passes a fault on as well. gr.Completion therefore marks the end of all
             ' queued work.

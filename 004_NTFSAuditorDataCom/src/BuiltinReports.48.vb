@@ -409,8 +409,8 @@ Partial Public Class BuiltinReports
     Private Sub LinkToEffectiveFileDetails()
         Try
             'Added code for DOP optimization
-            go = New BufferBlock(Of HfayH.q.qtkZx)(New DataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount})
-            ku2yQZ = New ActionBlock(Of HfayH.q.qtkZx)(New Func(Of HfayH.q.qtkZx, Task)(AddressOf pa), New ExecutionDataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
+            go = New BufferBlock(Of FolderPipeline.FolderWorkItem)(New DataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount})
+            ku2yQZ = New ActionBlock(Of FolderPipeline.FolderWorkItem)(New Func(Of FolderPipeline.FolderWorkItem, Task)(AddressOf pa), New ExecutionDataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
             ' With PropagateCompletion set, completing go also completes ku2yQZ once the items
             ' already queued have been handled.
             go.LinkTo(ku2yQZ, New DataflowLinkOptions With {.PropagateCompletion = True})
@@ -422,7 +422,7 @@ Partial Public Class BuiltinReports
     ''' A Nothing item is skipped. Errors are logged under a different label and are not rethrown,
     ''' so one failing folder does not stop the others.
     ''' </summary>
-    Private Function SearchAuditFileDetails(ByVal objOptions As HfayH.q.qtkZx) As Task
+    Private Function SearchAuditFileDetails(ByVal objOptions As FolderPipeline.FolderWorkItem) As Task
         Try
             If IsNothing(objOptions) = False Then
                 mm(objOptions.ServerName, objOptions.FolderName, objOptions.blnHidePerm)

@@ -6,8 +6,8 @@ Imports System.Threading.Tasks.Dataflow
 Partial Public Class BuiltinReports
     Dim eh As DataTable
 
-    Private gs As BufferBlock(Of HfayH.q.qtkZx)
-    Private gt As ActionBlock(Of HfayH.q.qtkZx)
+    Private gs As BufferBlock(Of FolderPipeline.FolderWorkItem)
+    Private gt As ActionBlock(Of FolderPipeline.FolderWorkItem)
 
     Public Sub InitLog()
         ' Any failure here is ignored, so a log that cannot be opened causes no error, and
@@ -220,7 +220,7 @@ Partial Public Class BuiltinReports
         Return blnColumnadded
     End Function
 
-    Private Function ProcessNestedGroupFolderItem(ByVal item As HfayH.q.qtkZx) As Task
+    Private Function ProcessNestedGroupFolderItem(ByVal item As FolderPipeline.FolderWorkItem) As Task
         Try
             ' Null items are skipped, and any exception from the folder scan is swallowed here
             ' without being logged.
@@ -237,8 +237,8 @@ Partial Public Class BuiltinReports
             ' With a bounded capacity, Post returns False when the buffer is full, while SendAsync
             ' waits for free space. For example, on 8 processors at most 8 items can wait in the
             ' buffer and 8 in the action block, with up to 8 running at once.
-            gs = New BufferBlock(Of HfayH.q.qtkZx)(New DataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount})
-            gt = New ActionBlock(Of HfayH.q.qtkZx)(New Func(Of HfayH.q.qtkZx, Task)(AddressOf ProcessNestedGroupsFolderDetails), New ExecutionDataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
+            gs = New BufferBlock(Of FolderPipeline.FolderWorkItem)(New DataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount})
+            gt = New ActionBlock(Of FolderPipeline.FolderWorkItem)(New Func(Of FolderPipeline.FolderWorkItem, Task)(AddressOf ProcessNestedGroupsFolderDetails), New ExecutionDataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
 
             ' Completing gs also completes gt once the buffered items have drained, so callers can
             ' wait on gt.Completion.

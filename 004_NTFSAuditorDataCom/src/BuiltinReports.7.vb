@@ -30,11 +30,11 @@ Partial Public Class BuiltinReports
     ''' </summary>
     Private gg As List(Of GroupMemeberInfo)
 
-    Private gk As BufferBlock(Of HfayH.q.qtkZx)
-    Private gl As ActionBlock(Of HfayH.q.qtkZx)
+    Private gk As BufferBlock(Of FolderPipeline.FolderWorkItem)
+    Private gl As ActionBlock(Of FolderPipeline.FolderWorkItem)
 
-    Private gm As BufferBlock(Of HfayH.q.qtkZx)
-    Private gn As ActionBlock(Of HfayH.q.qtkZx)
+    Private gm As BufferBlock(Of FolderPipeline.FolderWorkItem)
+    Private gn As ActionBlock(Of FolderPipeline.FolderWorkItem)
 
 #End Region
 
@@ -305,7 +305,7 @@ Partial Public Class BuiltinReports
     ''' Handles one queued folder synchronously. A Nothing item is ignored, and errors are only
     ''' logged.
     ''' </summary>
-    Private Function TraverseEffectivePermissionFolderDetails(ByVal folderItem As HfayH.q.qtkZx) As Task
+    Private Function TraverseEffectivePermissionFolderDetails(ByVal folderItem As FolderPipeline.FolderWorkItem) As Task
 
         Try
             If Not IsNothing(folderItem) Then
@@ -346,8 +346,8 @@ Partial Public Class BuiltinReports
             ' the items it is running against that bound and runs up to that many at once. On an
             ' 8-core machine that is at most 8 items in gl and 8 waiting in gk. Once both are
             ' full, Post on gk returns False and SendAsync waits for room.
-            gk = New BufferBlock(Of HfayH.q.qtkZx)(New DataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount})
-            gl = New ActionBlock(Of HfayH.q.qtkZx)(AddressOf ot, New ExecutionDataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
+            gk = New BufferBlock(Of FolderPipeline.FolderWorkItem)(New DataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount})
+            gl = New ActionBlock(Of FolderPipeline.FolderWorkItem)(AddressOf ot, New ExecutionDataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
             ' PropagateCompletion makes gl complete once gk has been completed and drained, which
             ' is what EffectiveFolderWaitAll awaits.
             gk.LinkTo(gl, New DataflowLinkOptions With {.PropagateCompletion = True})
@@ -951,10 +951,10 @@ Partial Public Class BuiltinReports
 
         Try
 
-            gm = New BufferBlock(Of HfayH.q.qtkZx)(New DataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount})
+            gm = New BufferBlock(Of FolderPipeline.FolderWorkItem)(New DataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount})
             ' Same bounds as the folder pipeline: at most Environment.ProcessorCount items running
             ' in gn and as many again waiting in gm.
-            gn = New ActionBlock(Of HfayH.q.qtkZx)(AddressOf ou, New ExecutionDataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
+            gn = New ActionBlock(Of FolderPipeline.FolderWorkItem)(AddressOf ou, New ExecutionDataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
             gm.LinkTo(gn, New DataflowLinkOptions With {.PropagateCompletion = True})
 
         Catch ex As Exception
@@ -967,7 +967,7 @@ Partial Public Class BuiltinReports
     ''' Handles one queued file item synchronously through hv. A Nothing item is ignored, and errors
     ''' are only logged.
     ''' </summary>
-    Private Function TraverseEffectiveFileDetails(ByVal folderItem As HfayH.q.qtkZx) As Task
+    Private Function TraverseEffectiveFileDetails(ByVal folderItem As FolderPipeline.FolderWorkItem) As Task
         Try
             If Not IsNothing(folderItem) Then
 

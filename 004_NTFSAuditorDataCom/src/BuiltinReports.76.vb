@@ -21,7 +21,7 @@ Partial Public Class BuiltinReports
         Dim loginCanceled As Boolean
         Dim loadLocalBinding As Boolean
         Dim isSpecialPermission As Boolean
-        Dim connStatus As HfayH.oBU8f.r
+        Dim connStatus As mVariables.ConMGRConnectionStatusEnum
         Dim accountStatus As AccountObjectStatus
         Dim accessRules As AuthorizationRuleCollection
         Dim connAsInfo As Object
@@ -491,7 +491,7 @@ Partial Public Class BuiltinReports
     ''' <param name="domainName"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Private Function GetDCForDoaminEx(ByVal domainName As String, ByVal connectionStatus As Object, ByVal connStatus As HfayH.oBU8f.r, _
+    Private Function GetDCForDoaminEx(ByVal domainName As String, ByVal connectionStatus As Object, ByVal connStatus As mVariables.ConMGRConnectionStatusEnum, _
                                         ByVal loadLocalBinding As Boolean, ByVal connAsInfo As Object, ByVal loginCanceled As Boolean, _
                                         ByVal cachedConnection As Object, ByVal commandType As Object) As String
 
@@ -511,7 +511,7 @@ Partial Public Class BuiltinReports
             ' over when nothing below supplies new ones.
             OnDZoZ = String.Empty
             LfNrPZ = String.Empty
-            connStatus = HfayH.oBU8f.r.ConMGRConnectionStatusNotConnected
+            connStatus = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected
             ' Only an exact "Y" takes the connection-manager path. Any other value enumerates
             ' domain controllers directly.
             If IsInteractive = "Y" Then
@@ -528,15 +528,15 @@ Partial Public Class BuiltinReports
                 ' An existing connection object overrides the host name and credentials found
                 ' so far.
                 If xW9ZbZ.GetConnectionObject(AssignedDomainName, connInfo) Then
-                    dcName = connInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyHostName)
-                    OnDZoZ = connInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyUserName)
-                    LfNrPZ = connInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyPassword)
+                    dcName = connInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyHostName)
+                    OnDZoZ = connInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                    LfNrPZ = connInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                     connInfo = Nothing
                 End If
 
-                If Not connectionStatus = HfayH.oBU8f.ZFuRS.ConMGRPropertyLoginCanceled Then
+                If Not connectionStatus = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled Then
 
-                    If Not connectionStatus = HfayH.oBU8f.r.ConMGRConnectionStatusConnected Then
+                    If Not connectionStatus = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusConnected Then
                         'call ConnectToComputer() without using a thread
                         'because if user have already provided input user
                         'name and password there will be no requirement for using
@@ -548,25 +548,25 @@ Partial Public Class BuiltinReports
 
                     If loadLocalBinding Then
                         If xW9ZbZ.GetConnectionObject(AssignedDomainName, connAsInfo) Then
-                            dcName = connAsInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyHostName)
-                            OnDZoZ = connAsInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyUserName)
-                            LfNrPZ = connAsInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyPassword)
+                            dcName = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyHostName)
+                            OnDZoZ = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                            LfNrPZ = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                             connAsInfo = Nothing
                         End If
                     Else
                         If xW9ZbZ.GetConnectionObject(AssignedDomainName, connAsInfo) Then
-                            dcName = connAsInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyHostName)
-                            OnDZoZ = connAsInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyUserName)
-                            LfNrPZ = connAsInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyPassword)
+                            dcName = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyHostName)
+                            OnDZoZ = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                            LfNrPZ = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                             connAsInfo = Nothing
                         End If
                     End If
                 Else
                     connAsInfo = New ConnectAsInfo
                     If xW9ZbZ.GetConnectionObject(AssignedDomainName, connAsInfo) Then
-                        dcName = connAsInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyHostName)
-                        OnDZoZ = connAsInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyUserName)
-                        LfNrPZ = connAsInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyPassword)
+                        dcName = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyHostName)
+                        OnDZoZ = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                        LfNrPZ = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                     End If
                 End If
 

@@ -165,14 +165,14 @@ NextFolder:
 
     Private Async Function TraversalFoldersForPowerSearchReports(ByVal blnHidePerm As Boolean, ByVal ServerName As String, ByVal DomainName As String, ByVal FolderName As String) As Task
         Try
-            Dim objFolderItem As New HfayH.q.qtkZx()
+            Dim objFolderItem As New FolderPipeline.FolderWorkItem()
             objFolderItem.blnHidePerm = blnHidePerm
             objFolderItem.ServerName = ServerName
             objFolderItem.DomainName = DomainName
             objFolderItem.FolderName = FolderName
             ' SendAsync completes only when go accepts or declines the item, so if go has a
             ' bounded capacity, this await holds the caller until there is room.
-            Await DataflowBlock.SendAsync(Of HfayH.q.qtkZx)(go, objFolderItem)
+            Await DataflowBlock.SendAsync(Of FolderPipeline.FolderWorkItem)(go, objFolderItem)
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "TraversalFoldersForPowerSearchReports")
         End Try

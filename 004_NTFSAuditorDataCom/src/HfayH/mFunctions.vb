@@ -329,7 +329,7 @@ ErrHandle:
 
         ' Each entry starts with local time as MM-DD-YYYY HH:MM:SS, then three spaces and
         ' Module-Function, then host, error number, message and item separated by tabs.
-        Print(intFileNumber, VB6.Format(Month(Now), "0#") & "-" & VB6.Format(Day(Now), "0#") & "-" & VB6.Format(Year(Now), "####"))
+        Print(intFileNumber, VB6.Format(Month(Now), "0#") & "-" & VB6.Format(DateAndTime.Day(Now), "0#") & "-" & VB6.Format(Year(Now), "####"))
         Print(intFileNumber, " " & VB6.Format(Hour(Now), "0#") & ":" & VB6.Format(Minute(Now), "0#") & ":" & VB6.Format(Second(Now), "0#"))
         PrintLine(intFileNumber, Space(3) & strModuleName & "-" & strFunctionName & vbTab & strHostName & vbTab & lngErrorNumber & vbTab & strErrorMessage & vbTab & strErrorItemDesc)
 
@@ -470,7 +470,7 @@ ErrHandle:
 
         'Add to the DB...
 
-        If ADConnectionManager.BackEndDatabase = eDatabaseType.MSACCESS Then
+        If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then
             cnnDatabaseConnection = CreateObject("ADODB.Connection")
             If OpenConnection(cnnDatabaseConnection, strReportDBName) Then
                 ' Both branches write only Src, ReportName and ReportStatus, leaving any other
@@ -496,7 +496,7 @@ ExitHandle:
         ' Cleanup runs after the normal close as well, so the close routines must accept a
         ' connection that is already closed.
         If Not (cnnDatabaseConnection Is Nothing) Then
-            If ADConnectionManager.BackEndDatabase = eDatabaseType.SQLSERVER Then
+            If ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                 CloseDBConnectionEx(cnnDatabaseConnection)
             Else
                 ' Close connection ----------
@@ -522,7 +522,7 @@ ErrHandle:
 
         'Add to the DB...
 
-        If ADConnectionManager.BackEndDatabase = eDatabaseType.MSACCESS Then
+        If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then
             cnnDatabaseConnection = CreateObject("ADODB.Connection")
             If OpenConnection(cnnDatabaseConnection, strReportDBName) Then
                 cnnDatabaseConnection.Execute("Insert into tblStatus ([Src], [ReportName], [ReportStatus]) Values(" & Quotes(strHostName) & "," & Quotes(strReportName) & "," & Quotes(strStatus) & ")", , 128S)
@@ -544,7 +544,7 @@ ErrHandle:
 
 ExitHandle:
         If Not (cnnDatabaseConnection Is Nothing) Then
-            If ADConnectionManager.BackEndDatabase = eDatabaseType.SQLSERVER Then
+            If ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                 CloseDBConnectionEx(cnnDatabaseConnection)
             Else
                 ' Close connection ----------
@@ -1059,7 +1059,7 @@ ErrHandle:
                                 ByRef objBindedObjectReference As Object, _
                                 ByRef blnCanPingHost As Boolean, _
                                 ByVal lngWndHandle As Integer, _
-                                ByRef ConnectionStatusValue As Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus, _
+                                ByRef ConnectionStatusValue As mVariables.ConMGRConnectionStatusEnum, _
                                 ByRef blnConnectionObjectAdded As Boolean, _
                                 ByRef varErrorInfo As Object, ByRef blnLocalConnection As Boolean) As Boolean
         '-----------------------------------------------------------------------------
@@ -1114,7 +1114,7 @@ ErrHandle:
 
         Dim lngStatusCode As Integer
 
-        Dim currentconnectionstatus As Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus
+        Dim currentconnectionstatus As mVariables.ConMGRConnectionStatusEnum
 
         ' POSITIVE ACTION PLAN
         ' Initialize variables.
@@ -1169,26 +1169,26 @@ ErrHandle:
                     ' own credentials.
                     If (OpenLDAPConnectionEx(strDCName, strUserName, strPassword, blnLocalConnection) = True) Then
                         objConnectAs = New ConnectAsInfo
-                        objConnectAs.SetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyHostName, strDCName)
-                        objConnectAs.SetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyUserName, strUserName)
-                        objConnectAs.SetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyPassword, strPassword)
-                        objConnectAs.SetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyConnectionStatus, Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus.ConMGRConnectionStatusConnected)
+                        objConnectAs.SetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyHostName, strDCName)
+                        objConnectAs.SetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName, strUserName)
+                        objConnectAs.SetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword, strPassword)
+                        objConnectAs.SetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyConnectionStatus, mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusConnected)
                         Exit For
                     End If
                 Next
-                strRetAccount = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyUserName)
-                strRetAuthInfo = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyPassword)
-                strHostName = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyHostName)
+                strRetAccount = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                strRetAuthInfo = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
+                strHostName = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyHostName)
                 ' The entry is registered as Connected under the domain name, and the chosen
                 ' controller's name becomes strHostName.
-                strConnectionID = AddUserContextInfoOfDomainToConnMGR(objConnMGR, strDomainName, strHostName, strRetAccount, strRetAuthInfo, Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus.ConMGRConnectionStatusConnected)
+                strConnectionID = AddUserContextInfoOfDomainToConnMGR(objConnMGR, strDomainName, strHostName, strRetAccount, strRetAuthInfo, mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusConnected)
 
                 If Not ISEmpty(strConnectionID) Then
                     ' Mark as an object is added
                     blnConnectionObjectAdded = True
 
                     ' Say the connect is available
-                    ConnectionStatusValue = Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus.ConMGRConnectionStatusConnected
+                    ConnectionStatusValue = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusConnected
 
                     ' Return true
                     bReturnValue = True
@@ -1197,7 +1197,7 @@ ErrHandle:
                 ' Without usable credentials this path falls back to the connection manager and
                 ' then the credentials dialog. Unlike the WMI branch, it does not depend on
                 ' lngWndHandle.
-                If currentconnectionstatus = Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus.ConMGRConnectionStatusNotConnected Then
+                If currentconnectionstatus = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected Then
                     ' ---------------------------------------------------
                     ' Create an object of ConnectAs class.
                     ' ---------------------------------------------------
@@ -1211,13 +1211,13 @@ ErrHandle:
                         ' ---------------------------------------------------
                         ' Load the connection information
                         ' ---------------------------------------------------
-                        currentconnectionstatus = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyConnectionStatus)
+                        currentconnectionstatus = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyConnectionStatus)
 
                         ' ---------------------------------------------------
                         ' Store the conn info
                         ' ---------------------------------------------------
-                        strRetAccount = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyUserName)
-                        strRetAuthInfo = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyPassword)
+                        strRetAccount = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                        strRetAuthInfo = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
 
                         ' ---------------------------------------------------
                         ' Destroy the connect as object
@@ -1228,14 +1228,14 @@ ErrHandle:
                     ' ---------------------------------------------------
                     ' Create an object of ConnectAs class.
                     ' ---------------------------------------------------
-                    If currentconnectionstatus = Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus.ConMGRConnectionStatusNotConnected Then
+                    If currentconnectionstatus = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected Then
                         objConnectAs = New ConnectAsInfo
 
                         ' ---------------------------------------------------
                         ' Initialize the ConnectAs Object - set the HostName
                         ' ---------------------------------------------------
-                        objConnectAs.SetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyDomainName, strDomainName)
-                        objConnectAs.SetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyHostName, strHostName)
+                        objConnectAs.SetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyDomainName, strDomainName)
+                        objConnectAs.SetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyHostName, strHostName)
 
                         ' ---------------------------------------------------
                         ' Show the credentials dialog and retrieve user supplied
@@ -1246,15 +1246,15 @@ ErrHandle:
                         frmcredentials.ConnectAsInfoObject = CType(objConnectAs, Object)
                         frmcredentials.ShowDialog()
 
-                        If objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyLoginCanceled) = False Then
-                            strRetAccount = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyUserName)
-                            strRetAuthInfo = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyPassword)
-                            strHostName = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyHostName)
+                        If objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled) = False Then
+                            strRetAccount = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                            strRetAuthInfo = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
+                            strHostName = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyHostName)
 
                             ' ----------------------------------------
                             ' Add the connection information to the ConnectionMgr object
                             ' ----------------------------------------
-                            strConnectionID = AddUserContextInfoOfDomainToConnMGR(objConnMGR, strDomainName, strHostName, strRetAccount, strRetAuthInfo, Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus.ConMGRConnectionStatusConnected)
+                            strConnectionID = AddUserContextInfoOfDomainToConnMGR(objConnMGR, strDomainName, strHostName, strRetAccount, strRetAuthInfo, mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusConnected)
 
                             ' ----------------------------------------
                             ' Check whether the connection is added successfully.
@@ -1264,22 +1264,22 @@ ErrHandle:
                                 blnConnectionObjectAdded = True
 
                                 ' Say the connect is available
-                                ConnectionStatusValue = Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus.ConMGRConnectionStatusConnected
+                                ConnectionStatusValue = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusConnected
 
                                 ' Return true
                                 bReturnValue = True
                             End If
                         Else
-                            lngLastError = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMgrPropertyLastConnectionError)
+                            lngLastError = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMgrPropertyLastConnectionError)
 
                             ' Any nonzero lngLastError counts as True here.
                             If lngLastError Then
                                 If lngLastError = -2147221164 Then
                                     '       ERR_CLASS_NOT_REGISTERED
-                                    ConnectionStatusValue = Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus.ConMGRConnectionStatusNotConnected
+                                    ConnectionStatusValue = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected
                                     ReDim varErrorInfo(1)
                                     varErrorInfo(0) = lngLastError
-                                    varErrorInfo(1) = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMgrPropertyLastConnectionErrorDesc)
+                                    varErrorInfo(1) = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMgrPropertyLastConnectionErrorDesc)
 
                                 Else
                                     ' ---------------------------------------------------
@@ -1288,7 +1288,7 @@ ErrHandle:
                                     ' with the Connect operation. No error is raised and operation
                                     ' is remained unreported.
                                     ' ---------------------------------------------------
-                                    ConnectionStatusValue = Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus.ConMGRConnectionStatusCancelled
+                                    ConnectionStatusValue = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusCancelled
                                     ReDim varErrorInfo(1)
                                     varErrorInfo(0) = 1223S
                                     varErrorInfo(1) = "The operation was canceled by the user."
@@ -1301,7 +1301,7 @@ ErrHandle:
                                 ' with the Connect operation. No error is raised and operation
                                 ' is remained unreported.
                                 ' ---------------------------------------------------
-                                ConnectionStatusValue = Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus.ConMGRConnectionStatusCancelled
+                                ConnectionStatusValue = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusCancelled
                                 ReDim varErrorInfo(1)
                                 varErrorInfo(0) = 1223S
                                 varErrorInfo(1) = "The operation was canceled by the user."
@@ -1348,13 +1348,13 @@ ErrHandle:
                                         ' ---------------------------------------------------
                                         ' Load the connection information
                                         ' ---------------------------------------------------
-                                        currentconnectionstatus = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyConnectionStatus)
+                                        currentconnectionstatus = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyConnectionStatus)
 
                                         ' ---------------------------------------------------
                                         ' Store the conn info
                                         ' ---------------------------------------------------
-                                        strRetAccount = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyUserName)
-                                        strRetAuthInfo = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyPassword)
+                                        strRetAccount = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                                        strRetAuthInfo = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
 
                                         ' ---------------------------------------------------
                                         ' Destroy the connect as object
@@ -1365,7 +1365,7 @@ ErrHandle:
                                     ' ---------------------------------------------------
                                     ' Create an object of ConnectAs class.
                                     ' ---------------------------------------------------
-                                    If currentconnectionstatus = Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus.ConMGRConnectionStatusNotConnected Then
+                                    If currentconnectionstatus = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected Then
                                         ' The dialog is shown only while the status is still
                                         ' NotConnected. The status comes from the manager entry if
                                         ' one exists, otherwise from the caller. A status of
@@ -1376,8 +1376,8 @@ ErrHandle:
                                         ' ---------------------------------------------------
                                         ' Initialize the ConnectAs Object - set the HostName
                                         ' ---------------------------------------------------
-                                        objConnectAs.SetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyDomainName, strDomainName)
-                                        objConnectAs.SetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyHostName, strHostName)
+                                        objConnectAs.SetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyDomainName, strDomainName)
+                                        objConnectAs.SetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyHostName, strHostName)
 
                                         ' ---------------------------------------------------
                                         ' Show the credentials dialog and retrieve user supplied
@@ -1392,17 +1392,17 @@ ErrHandle:
                                         ' afterwards.
                                         frmcredentials.ShowDialog()
 
-                                        If objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyLoginCanceled) = False Then
-                                            strRetAccount = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyUserName)
-                                            strRetAuthInfo = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyPassword)
+                                        If objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled) = False Then
+                                            strRetAccount = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                                            strRetAuthInfo = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                                             ' The host name is read back from the dialog, so the
                                             ' entry may be registered for a host other than the
                                             ' one passed in.
-                                            strHostName = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyHostName)
+                                            strHostName = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyHostName)
                                             ' ----------------------------------------
                                             ' Add the connection information to the ConnectionMgr object
                                             ' ----------------------------------------
-                                            strConnectionID = AddUserContextInfoOfDomainToConnMGR(objConnMGR, strDomainName, strHostName, strRetAccount, strRetAuthInfo, Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus.ConMGRConnectionStatusConnected)
+                                            strConnectionID = AddUserContextInfoOfDomainToConnMGR(objConnMGR, strDomainName, strHostName, strRetAccount, strRetAuthInfo, mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusConnected)
 
                                             ' ----------------------------------------
                                             ' Check whether the connection is added successfully.
@@ -1412,7 +1412,7 @@ ErrHandle:
                                                 blnConnectionObjectAdded = True
 
                                                 ' Say the connect is available
-                                                ConnectionStatusValue = Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus.ConMGRConnectionStatusConnected
+                                                ConnectionStatusValue = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusConnected
 
                                                 ' Return true
                                                 bReturnValue = True
@@ -1423,15 +1423,15 @@ ErrHandle:
                                             ' leaves the status NotConnected and passes the form's
                                             ' own description on. Any other nonzero code, or zero,
                                             ' is treated as a user cancel.
-                                            lngLastError = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMgrPropertyLastConnectionError)
+                                            lngLastError = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMgrPropertyLastConnectionError)
 
                                             If lngLastError Then
                                                 If lngLastError = -2147221164 Then
                                                     '       ERR_CLASS_NOT_REGISTERED
-                                                    ConnectionStatusValue = Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus.ConMGRConnectionStatusNotConnected
+                                                    ConnectionStatusValue = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected
                                                     ReDim varErrorInfo(1)
                                                     varErrorInfo(0) = lngLastError
-                                                    varErrorInfo(1) = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMgrPropertyLastConnectionErrorDesc)
+                                                    varErrorInfo(1) = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMgrPropertyLastConnectionErrorDesc)
 
                                                 Else
 
@@ -1441,7 +1441,7 @@ ErrHandle:
                                                     ' with the Connect operation. No error is raised and operation
                                                     ' is remained unreported.
                                                     ' ---------------------------------------------------
-                                                    ConnectionStatusValue = Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus.ConMGRConnectionStatusCancelled
+                                                    ConnectionStatusValue = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusCancelled
                                                     ' On every failure path varErrorInfo ends up as a
                                                     ' two-element array, code then text, replacing
                                                     ' whatever the failed bind stored there.
@@ -1459,7 +1459,7 @@ ErrHandle:
                                                 ' with the Connect operation. No error is raised and operation
                                                 ' is remained unreported.
                                                 ' ---------------------------------------------------
-                                                ConnectionStatusValue = Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus.ConMGRConnectionStatusCancelled
+                                                ConnectionStatusValue = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusCancelled
                                                 ReDim varErrorInfo(1)
                                                 varErrorInfo(0) = 1223S
                                                 varErrorInfo(1) = "The operation was canceled by the user."
@@ -1508,7 +1508,7 @@ ErrorHandler:
                                 ByRef objBindedObjectReference As Object, _
                                 ByRef blnCanPingHost As Boolean, _
                                 ByVal lngWndHandle As Integer, _
-                                ByRef ConnectionStatusValue As Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus, _
+                                ByRef ConnectionStatusValue As mVariables.ConMGRConnectionStatusEnum, _
                                 ByRef blnConnectionObjectAdded As Boolean, _
                                 ByRef varErrorInfo As Object, Optional ByVal currentowner As Form = Nothing) As Boolean
 
@@ -1562,7 +1562,7 @@ ErrorHandler:
 
         Dim lngStatusCode As Integer
 
-        Dim currentconnectionstatus As Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus
+        Dim currentconnectionstatus As mVariables.ConMGRConnectionStatusEnum
 
         ' POSITIVE ACTION PLAN
         ' Initialize variables.
@@ -1625,13 +1625,13 @@ ErrorHandler:
                                     ' ---------------------------------------------------
                                     ' Load the connection information
                                     ' ---------------------------------------------------
-                                    currentconnectionstatus = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyConnectionStatus)
+                                    currentconnectionstatus = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyConnectionStatus)
 
                                     ' ---------------------------------------------------
                                     ' Store the conn info
                                     ' ---------------------------------------------------
-                                    strRetAccount = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyUserName)
-                                    strRetAuthInfo = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyPassword)
+                                    strRetAccount = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                                    strRetAuthInfo = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
 
                                     ' ---------------------------------------------------
                                     ' Destroy the connect as object
@@ -1642,14 +1642,14 @@ ErrorHandler:
                                 ' ---------------------------------------------------
                                 ' Create an object of ConnectAs class.
                                 ' ---------------------------------------------------
-                                If currentconnectionstatus = Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus.ConMGRConnectionStatusNotConnected Then
+                                If currentconnectionstatus = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected Then
                                     objConnectAs = New ConnectAsInfo
 
                                     ' ---------------------------------------------------
                                     ' Initialize the ConnectAs Object - set the HostName
                                     ' ---------------------------------------------------
-                                    objConnectAs.SetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyDomainName, strDomainName)
-                                    objConnectAs.SetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyHostName, strHostName)
+                                    objConnectAs.SetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyDomainName, strDomainName)
+                                    objConnectAs.SetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyHostName, strHostName)
 
                                     ' ---------------------------------------------------
                                     ' Show the credentials dialog and retrieve user supplied
@@ -1662,17 +1662,17 @@ ErrorHandler:
                                     ' Passing Nothing behaves like ShowDialog with no argument.
                                     frmcredentials.ShowDialog(CType(currentowner, IWin32Window))
 
-                                    If objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyLoginCanceled) = False Then
-                                        strRetAccount = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyUserName)
+                                    If objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled) = False Then
+                                        strRetAccount = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
                                         ' Unlike ConnectToComputer, the host name is not read back
                                         ' from the dialog, so the entry is registered for the host
                                         ' passed in.
-                                        strRetAuthInfo = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyPassword)
+                                        strRetAuthInfo = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
 
                                         ' ----------------------------------------
                                         ' Add the connection information to the ConnectionMgr object
                                         ' ----------------------------------------
-                                        strConnectionID = AddUserContextInfoOfDomainToConnMGR(objConnMGR, strDomainName, strHostName, strRetAccount, strRetAuthInfo, Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus.ConMGRConnectionStatusConnected)
+                                        strConnectionID = AddUserContextInfoOfDomainToConnMGR(objConnMGR, strDomainName, strHostName, strRetAccount, strRetAuthInfo, mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusConnected)
 
                                         ' ----------------------------------------
                                         ' Check whether the connection is added successfully.
@@ -1682,21 +1682,21 @@ ErrorHandler:
                                             blnConnectionObjectAdded = True
 
                                             ' Say the connect is available
-                                            ConnectionStatusValue = Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus.ConMGRConnectionStatusConnected
+                                            ConnectionStatusValue = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusConnected
 
                                             ' Return true
                                             bReturnValue = True
                                         End If
                                     Else
-                                        lngLastError = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMgrPropertyLastConnectionError)
+                                        lngLastError = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMgrPropertyLastConnectionError)
 
                                         If lngLastError Then
                                             If lngLastError = -2147221164 Then
                                                 '       ERR_CLASS_NOT_REGISTERED
-                                                ConnectionStatusValue = Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus.ConMGRConnectionStatusNotConnected
+                                                ConnectionStatusValue = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected
                                                 ReDim varErrorInfo(1)
                                                 varErrorInfo(0) = lngLastError
-                                                varErrorInfo(1) = objConnectAs.GetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMgrPropertyLastConnectionErrorDesc)
+                                                varErrorInfo(1) = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMgrPropertyLastConnectionErrorDesc)
 
                                             Else
 
@@ -1706,7 +1706,7 @@ ErrorHandler:
                                                 ' with the Connect operation. No error is raised and operation
                                                 ' is remained unreported.
                                                 ' ---------------------------------------------------
-                                                ConnectionStatusValue = Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus.ConMGRConnectionStatusCancelled
+                                                ConnectionStatusValue = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusCancelled
                                                 ReDim varErrorInfo(1)
                                                 varErrorInfo(0) = 1223S
                                                 varErrorInfo(1) = "The operation was canceled by the user."
@@ -1721,7 +1721,7 @@ ErrorHandler:
                                             ' with the Connect operation. No error is raised and operation
                                             ' is remained unreported.
                                             ' ---------------------------------------------------
-                                            ConnectionStatusValue = Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus.ConMGRConnectionStatusCancelled
+                                            ConnectionStatusValue = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusCancelled
                                             ReDim varErrorInfo(1)
                                             varErrorInfo(0) = 1223S
                                             varErrorInfo(1) = "The operation was canceled by the user."
@@ -1729,7 +1729,7 @@ ErrorHandler:
                                         End If
 
                                     End If
-                                ElseIf currentconnectionstatus = Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus.ConMGRConnectionStatusConnected Then
+                                ElseIf currentconnectionstatus = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusConnected Then
                                     ' An entry already Connected for this domain sets
                                     ' blnConnectionObjectAdded, but the function still returns the
                                     ' failed bind result. Callers must read both outputs.
@@ -1762,7 +1762,7 @@ ErrorHandler:
         Resume ExitHandler
     End Function
 
-    Function AddUserContextInfoOfDomainToConnMGR(ByRef objConMGR As Object, ByVal strDomainName As String, ByVal strHostName As String, ByVal strAccount As String, ByVal strAuthInfo As String, ByVal ConnectionStatusValue As Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.ConnectionStatus) As String
+    Function AddUserContextInfoOfDomainToConnMGR(ByRef objConMGR As Object, ByVal strDomainName As String, ByVal strHostName As String, ByVal strAccount As String, ByVal strAuthInfo As String, ByVal ConnectionStatusValue As mVariables.ConMGRConnectionStatusEnum) As String
         '-----------------------------------------------------------------------------
         '
         ' FUNCTION NAME         :   AddUserContextInfoOfDomainToConnMGR
@@ -1799,22 +1799,22 @@ ErrorHandler:
             ' Create an object of ConnectAs class.
             objConnectAs = New ConnectAsInfo
             ' Initialize the ConnectAs Object - set the Connection ID
-            objConnectAs.SetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMgrPropertyConnectionID, strDefDomainName)
+            objConnectAs.SetInfo(mVariables.ConMGRPropertyEnum.ConMgrPropertyConnectionID, strDefDomainName)
 
             ' Initialize the ConnectAs Object - set the DomainName
-            objConnectAs.SetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyDomainName, strDomainName)
+            objConnectAs.SetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyDomainName, strDomainName)
 
             ' Initialize the ConnectAs Object - set the HostName
-            objConnectAs.SetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyHostName, strHostName)
+            objConnectAs.SetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyHostName, strHostName)
 
             ' Initialize the ConnectAs Object - set the DefUserName
-            objConnectAs.SetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyUserName, strDefUserName)
+            objConnectAs.SetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName, strDefUserName)
 
             ' Initialize the ConnectAs Object - set the DefPassword
-            objConnectAs.SetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyPassword, strAuthInfo)
+            objConnectAs.SetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword, strAuthInfo)
 
             ' Initialize the ConnectAs Object - set the ConnectionStatus
-            objConnectAs.SetInfo(Pelvera.NTFSSecurityManagementSuite.Common.ConnectAsBase.eConMGRProperty.ConMGRPropertyConnectionStatus, ConnectionStatusValue)
+            objConnectAs.SetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyConnectionStatus, ConnectionStatusValue)
 
 
             ' Add a new connection
@@ -2036,11 +2036,11 @@ ErrorHandler:
             ' from ADConnectionManager. An auth mode that matches neither case leaves the string
             ' empty, so Open throws and False is returned.
             Select Case ADConnectionManager.CurrentAuthMode ' Check applciation mode
-                Case eAuthenticationType.SQLAuthentication 'SQL Auth mode
+                Case AuthenticationMode.SQLAuthentication 'SQL Auth mode
 
                     strConStr = "Data Source=" & ADConnectionManager.SQLServerName & ";Initial Catalog=" & strDatabaseName & ";User ID=" & ADConnectionManager.SQLServerUserName & ";Password=" & ADConnectionManager.SQLServerUserPassword
 
-                Case eAuthenticationType.WindowAuthentication 'Windows mode
+                Case AuthenticationMode.WindowsAuthentication 'Windows mode
 
                     strConStr = "Data Source=" & ADConnectionManager.SQLServerName & ";Initial Catalog=" & strDatabaseName & ";Integrated Security=SSPI"
 
