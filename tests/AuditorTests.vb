@@ -52,4 +52,12 @@ Public Class AuditorTests
         objConnection.Close()
     End Sub
 
+    <Fact>
+    Public Sub ReportCatalogueSortsPermissionReportsIntoTheirCategory()
+        Dim objReports As New Reports()
+        Assert.Equal(2S, objReports.GetReportCategoryIDForReport("Report222"))
+        Assert.Equal(1S, objReports.GetReportCategoryIDForReport("Report300"))
+        Assert.Equal(New String() {"Permissions"}, objReports.GetReportCategoryNamesForID(2))
+    End Sub
+
 End Class
