@@ -23,6 +23,7 @@ Public Class AuditorTests
 
     <Fact>
     Public Sub CheckDbCreatesTheReportsDatabase()
+        NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess
         Dim objData As New DataHandler()
         objData.GStr_Path = NewDataFolder()
 
@@ -35,6 +36,7 @@ Public Class AuditorTests
 
     <Fact>
     Public Sub ReportQueryRunsAgainstTheCheckDbSchema()
+        NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess
         Dim objData As New DataHandler()
         objData.GStr_Path = NewDataFolder()
         objData.CheckDb("Reports")
