@@ -49,7 +49,7 @@ Partial Public Class DataHandler
             ' The database name, its existence and the table-name segment all come from the
             ' resolved resource name, so the "." substitution has to happen first.
             lStr_sqlFileName = SingleSQLDbName(AStr_Resource)
-            lBln_CheckResExist = CheckSQLExistence(lStr_sqlFileName)
+            lBln_CheckResExist = mGlob.CheckSQLdbExistence(lStr_sqlFileName)
             ' The segment sits between the common prefix and each base name. This keeps apart the
             ' same-named tables of different resources, such as tblStatus or
             ' tblFolderPermReportLevelOptions.
