@@ -7,6 +7,6 @@ Imports NTFSSecurityManagementSuiteCommon
 Public Class ACE_ShareInformation
     Inherits ACE_Information
 
-    Public Property ShareType As Integer
+    Public Property ShareType As String
     Public Property Comments As String
 End Class

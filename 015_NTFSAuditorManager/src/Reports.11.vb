@@ -10,8 +10,6 @@ Partial Public Class Reports
 
 #Region " Reports "
 
-    Dim cn As List(Of ACE_ShareInformation)
-    Dim co As List(Of ACE_ShareInformation)
 #End Region
 
 
@@ -216,26 +214,26 @@ Partial Public Class Reports
 
                                             ' Both lists are replaced for every share, so their
                                             ' counts reflect this share only.
-                                            cn = New List(Of ACE_ShareInformation)
-                                            co = New List(Of ACE_ShareInformation)
+                                            m_SecurityShareList = New List(Of ACE_ShareInformation)
+                                            m_ShareList = New List(Of ACE_ShareInformation)
 
                                             If includeSummary = True Then
-                                                sharePermissions.GetShareInfo(computerName, shareName, sharePath, co)
-                                                sharePermissions.GetShareSecurityInfo(computerName, shareName, sharePath, cn)
+                                                sharePermissions.GetShareInfo(computerName, shareName, sharePath, m_ShareList)
+                                                sharePermissions.GetShareSecurityInfo(computerName, shareName, sharePath, m_SecurityShareList)
 
                                                 ' In summary mode a share is stored only when its
-                                                ' security info returned entries; the co list from
+                                                ' security info returned entries; the m_ShareList list from
                                                 ' GetShareInfo does not decide it.
-                                                If cn.Count > 0 Then
-                                                    InsertToSharesList(computerName, shareName)
-                                                    InsertToSharesSummaryList(computerName, shareName)
+                                                If m_SecurityShareList.Count > 0 Then
+                                                    saveAllSharesIntoDB(computerName, shareName)
+                                                    saveAllSharesSecurityIntoDB(computerName, shareName)
                                                 End If
 
                                             Else
-                                                sharePermissions.GetShareInfo(computerName, shareName, sharePath, co)
+                                                sharePermissions.GetShareInfo(computerName, shareName, sharePath, m_ShareList)
 
-                                                If co.Count > 0 Then
-                                                    InsertToSharesList(computerName, shareName)
+                                                If m_ShareList.Count > 0 Then
+                                                    saveAllSharesIntoDB(computerName, shareName)
                                                 End If
 
                                             End If

@@ -9,7 +9,6 @@ Imports NTFSSecurityManagementSuiteCommon
 
 Partial Public Class Reports
 #Region "Declarations"
-    Private ACEWriteHelpObj As DataHandler
 
     Private m_ShareList As List(Of ACE_ShareInformation)
     Private m_SecurityShareList As List(Of ACE_ShareInformation)
@@ -37,7 +36,7 @@ Partial Public Class Reports
 
             Try
                 If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then 'for ms access DB Connectivity
-                    strDBName = ACEWriteHelpObj.DbName("Reports")
+                    strDBName = objDataHandler.DbName("Reports")
 
                     ' Deletes before inserting, scoped to this server and share. If the connection
                     ' or table open below then fails, the share is left with no rows, and an empty
@@ -99,19 +98,19 @@ Partial Public Class Reports
                     strDBName = ADConnectionManager.GetSQLDBName()
 
 
-                    If ACEWriteHelpObj.GStr_Interactive = "N" Then
+                    If objDataHandler.GStr_Interactive = "N" Then
                         ' In non-interactive mode the table name is the SQL table prefix plus
                         ' Gstr_TableTimeStamp plus "tblShare". Otherwise "BRtblShare" is used. The
                         ' select below must build the same name, or rows go to a table that was
                         ' not cleared.
-                        ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & ACEWriteHelpObj.Gstr_TableTimeStamp & "tblShare" & "]", ADConnectionManager.GetSQLDBName(), "[ServerName] = " & Quotes(ServerName) & "AND [ShareName] = " & Quotes(ShareName))
+                        ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare" & "]", ADConnectionManager.GetSQLDBName(), "[ServerName] = " & Quotes(ServerName) & "AND [ShareName] = " & Quotes(ShareName))
                     Else
                         ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & "BRtblShare" & "]", ADConnectionManager.GetSQLDBName(), "[ServerName] = " & Quotes(ServerName) & "AND [ShareName] = " & Quotes(ShareName))
                     End If
 
                     mGlob.OpenDBConnectionEx(accessAllSharesdb, strDBName)
-                    If ACEWriteHelpObj.GStr_Interactive = "N" Then
-                        tmp_sql = "Select * from [" & ADConnectionManager.GetSQLTablesName() & ACEWriteHelpObj.Gstr_TableTimeStamp & "tblShare" & "] where 1=2"
+                    If objDataHandler.GStr_Interactive = "N" Then
+                        tmp_sql = "Select * from [" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare" & "] where 1=2"
                     Else
                         tmp_sql = "Select * from [" & ADConnectionManager.GetSQLTablesName() & "BRtblShare" & "] where 1=2"
                     End If
@@ -187,7 +186,7 @@ Partial Public Class Reports
             Try
                 'For access backend
                 If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then 'for ms access DB Connectivity
-                    strDBName = ACEWriteHelpObj.DbName("Reports")
+                    strDBName = objDataHandler.DbName("Reports")
                     ' In this table the share column is SecShareName, not ShareName, so the delete
                     ' filter and the inserted rows must both use it.
                     Zap("tblShareSecurity", strDBName, "[ServerName] = " & Quotes(ServerName) & "AND [SecShareName] = " & Quotes(ShareName))
@@ -234,18 +233,18 @@ Partial Public Class Reports
                     strDBName = ADConnectionManager.GetSQLDBName()
 
                     ' Delete the records from the table with name tblShareSecurity.
-                    If ACEWriteHelpObj.GStr_Interactive = "N" Then
+                    If objDataHandler.GStr_Interactive = "N" Then
                         ' Uses the same naming rule as the select below: timestamped in
                         ' non-interactive mode, "BR" prefixed otherwise. Both must be kept in
                         ' step.
-                        ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & ACEWriteHelpObj.Gstr_TableTimeStamp & "tblShareSecurity" & "]", ADConnectionManager.GetSQLDBName(), "[ServerName] = " & Quotes(ServerName) & "AND [SecShareName] = " & Quotes(ShareName))
+                        ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShareSecurity" & "]", ADConnectionManager.GetSQLDBName(), "[ServerName] = " & Quotes(ServerName) & "AND [SecShareName] = " & Quotes(ShareName))
                     Else
                         ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & "BRtblShareSecurity" & "]", ADConnectionManager.GetSQLDBName(), "[ServerName] = " & Quotes(ServerName) & "AND [SecShareName] = " & Quotes(ShareName))
                     End If
 
                     mGlob.OpenDBConnectionEx(accessAllSharesSecuritydb, strDBName)
-                    If ACEWriteHelpObj.GStr_Interactive = "N" Then
-                        tmp_sql = "Select * from [" & ADConnectionManager.GetSQLTablesName() & ACEWriteHelpObj.Gstr_TableTimeStamp & "tblShareSecurity" & "] where 1=2"
+                    If objDataHandler.GStr_Interactive = "N" Then
+                        tmp_sql = "Select * from [" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShareSecurity" & "] where 1=2"
                     Else
                         tmp_sql = "Select * from [" & ADConnectionManager.GetSQLTablesName() & "BRtblShareSecurity" & "] where 1=2"
                     End If
