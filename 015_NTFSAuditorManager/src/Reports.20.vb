@@ -32,43 +32,51 @@ Partial Public Class Reports
     End Function
 
     ''' <summary>
-    ''' In AD enumeration mode (EnumMode 1) the domain reports 2, 3, 5, 6 and 7 select by server
-    ''' (detail1 holds server names) instead of by domain. Other reports keep their FROM clause.
+    ''' The condition that keeps one report's rows apart where reports share a table: the user and
+    ''' group reports write tbluser and are told apart by ReportID (as GetSQL reads them). Other
+    ''' reports own their tables and get no condition.
     ''' </summary>
-    Public Sub GetADFromQuery(ByRef From As String)
-        If String.Equals(Replace(objDataHandler.GStr_Tab, "Reports-", ""), "Report2") Then
-            From = ""
-            From = " From tblOSDetails,tblDomainMaster Where tblOSDetails.DomainName = tblDomainMaster.DomainName " & _
-                    " And tblOSDetails.ServerName = tblDomainMaster.ServerName " & _
-                    " And tblOSDetails.ServerName in " & _
-                    " (Select detail1 from tblReportConfig Where detail1 <> null)"
-        ElseIf String.Equals(Replace(objDataHandler.GStr_Tab, "Reports-", ""), "Report3") Then
-            From = ""
-            ' The OSType like 'Error%' terms keep servers whose collection failed in the result.
-            From = " From tblDomainMaster Where ServerName in " & _
-                    "(Select detail1 from tblReportConfig where detail1 is not null)" & _
-                    " And ( OSType in (select name from tblReportConfig where name is not null) or OSType like 'Error%')"
-        ElseIf String.Equals(Replace(objDataHandler.GStr_Tab, "Reports-", ""), "Report5") Then
-            From = ""
-            From = " From tblAppServers,tblDomainMaster Where tblAppServers.DomainName = tblDomainMaster.DomainName " & _
-                    " And tblAppServers.ServerName = tblDomainMaster.ServerName " & _
-                    " And ( OSType in (Select Name from tblReportConfig Where Name <> null) or OSType like 'Error%') And tblAppServers.ServerName in " & _
-                    " (Select detail1 from tblReportConfig Where detail1 <> null)"
+    Private Function dr(ByVal strReportID As String) As String
+        Select Case strReportID
+            Case "Report8", "Report9", "Report10", "Report11", "Report12", "Report13", "Report114", "Report15"
+                Return " And ReportID = " & mGlob.Quotes(strReportID)
+        End Select
+        Return ""
+    End Function
 
-        ElseIf String.Equals(Replace(objDataHandler.GStr_Tab, "Reports-", ""), "Report6") Then
-            From = ""
-            From = " From tblService,tblDomainMaster Where tblService.DomainName = tblDomainMaster.DomainName " & _
-                    " And tblService.ServerName = tblDomainMaster.ServerName" & _
-                    " And ( OSType in (Select Name from tblReportConfig Where Name <> null) or OSType like 'Error%') And tblService.ServerName in" & _
-                    " (Select detail1 from tblReportConfig Where detail1 <> null)"
-        ElseIf String.Equals(Replace(objDataHandler.GStr_Tab, "Reports-", ""), "Report7") Then
-            From = ""
-            From = " From tblAudit,tblDomainMaster Where tblAudit.DomainName = tblDomainMaster.DomainName And" & _
-                    " tblAudit.ServerName = tblDomainMaster.ServerName" & _
-                    " And tblAudit.ServerName in (Select detail1 from tblReportConfig Where detail1 <> null) And" & _
-                    " (Auditstatus in (Select detail from tblreportconfig where detail <> null) Or AuditStatus like 'Error%' or ostype like 'Error%') And" & _
-                    " (OSType in (Select name from tblreportconfig where name <> null) or ostype like 'Error%')"
-        End If
+    ''' <summary>
+    ''' Records that a source's collection for a report is done: the tblStatus row (Src,
+    ''' ReportName) gets status "D" and the time, replacing an earlier row. strDbName is the Access
+    ''' file or, with the SQL Server back end, the database; a status table or status of Nothing
+    ''' means tblStatus and "D".
+    ''' </summary>
+    Private Sub AJr59Z(ByVal strSrc As String, ByVal strReportName As String, ByVal strDbName As String, Optional ByVal strStatusTableName As String = Nothing, Optional ByVal strStatus As String = Nothing)
+        Dim objConnection As Object = Nothing
+        Dim objCommand As Object
+        Dim blnSQLServer As Boolean = (ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer)
+        If strStatusTableName Is Nothing Then strStatusTableName = "tblStatus"
+        If strStatus Is Nothing Then strStatus = "D"
+        Try
+            If Not If(blnSQLServer, mGlob.OpenDBConnectionEx(objConnection, strDbName), mGlob.OpenConnection(objConnection, strDbName)) Then Exit Sub
+            objCommand = CreateObject("ADODB.Command")
+            objCommand.ActiveConnection = objConnection
+            objCommand.CommandText = "Delete from [" & strStatusTableName & "] where Src = ? and ReportName = ?"
+            objCommand.Parameters.Append(objCommand.CreateParameter("Src", 200, 1, 255, strSrc))
+            objCommand.Parameters.Append(objCommand.CreateParameter("ReportName", 200, 1, 255, strReportName))
+            objCommand.Execute()
+            objCommand = CreateObject("ADODB.Command")
+            objCommand.ActiveConnection = objConnection
+            objCommand.CommandText = "Insert into [" & strStatusTableName & "] (Src, ReportName, ReportStatus, ReportDate) values (?, ?, ?, ?)"
+            objCommand.Parameters.Append(objCommand.CreateParameter("Src", 200, 1, 255, strSrc))
+            objCommand.Parameters.Append(objCommand.CreateParameter("ReportName", 200, 1, 255, strReportName))
+            objCommand.Parameters.Append(objCommand.CreateParameter("ReportStatus", 200, 1, 2, strStatus))
+            objCommand.Parameters.Append(objCommand.CreateParameter("ReportDate", 200, 1, 100, CStr(Now)))
+            objCommand.Execute()
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, "Reports", "AJr59Z")
+        Finally
+            If blnSQLServer Then mGlob.CloseDBConnectionEx(objConnection) Else mGlob.CloseConnection(objConnection)
+        End Try
     End Sub
 
 End Class
