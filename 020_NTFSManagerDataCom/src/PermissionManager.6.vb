@@ -28,7 +28,7 @@ Partial Public Class PermissionManager
     Private Sub RemoveFileAllAccounts(ByVal filepath As String)
         Try
             Dim objFileInfo As FileInfo = New FileInfo(filepath)
-            RightsPositon = CollectSelectedPermissionforRevoke()
+            RightsPositon = CollectSelectedPermission()
 
 
             objFileSecurity = System.IO.File.GetAccessControl(filepath, AccessControlSections.Access)
@@ -93,7 +93,7 @@ Partial Public Class PermissionManager
 
             Next
 
-            ModifiyRevokeKeywordFile(objFileSecurity, objFileInfo)
+            setFilecontroller(objFileSecurity, objFileInfo)
 
             If SelectedAceTypelist.Contains("Both") = True Or SelectedAceTypelist.Contains("Allow") = True Then
                 ' Reading the ACL again discards the in-memory changes made above. This pass sees
@@ -113,7 +113,7 @@ Partial Public Class PermissionManager
                         HasSubinherited = True
                     End If
                 Next
-                ModifiyGrantKeywordFile(objFileSecurity, objFileInfo)
+                setFilecontroller(objFileSecurity, objFileInfo)
             End If
 
 
@@ -121,7 +121,7 @@ Partial Public Class PermissionManager
             ' setInheritance also runs after a partial failure. It is skipped only when nothing
             ' matched and nothing failed.
             If HasSubinherited = True Then
-                setInheritance(filepath, IsProtected)
+                CheckandAllowInheritance(filepath, IsProtected)
             End If
 
         Catch ex As Exception
@@ -156,10 +156,10 @@ Partial Public Class PermissionManager
                     TraverseRemoveDirectorySelectedAccountswithExactMatch(currentfolderpath)
                 Next
                 SetStausTextnew(ApplySubFolderPath, DirectoryPath, "Removing the selected accounts with the selected permissions...", "")
-                RegisterSubFolderPermission("RemoveDirectorySelectedAccountswithExactMatch", DirectoryPath)
+                ProcessDirectoryforRevokePermissions("RemoveDirectorySelectedAccountswithExactMatch", DirectoryPath)
             Else
                 'Called Where there is No Sub-folders.
-                RegisterSubFolderPermission("RemoveDirectorySelectedAccountswithExactMatch", DirectoryPath)
+                ProcessDirectoryforRevokePermissions("RemoveDirectorySelectedAccountswithExactMatch", DirectoryPath)
             End If
 
 
@@ -183,7 +183,7 @@ Partial Public Class PermissionManager
         Try
             Dim objDirectoryInfo As DirectoryInfo = New DirectoryInfo(filepath)
 
-            RightsPositon = CollectSelectedPermissionforRevoke()
+            RightsPositon = CollectSelectedPermission()
 
             objDirectorySecurity = System.IO.Directory.GetAccessControl(filepath, AccessControlSections.Access)
             HasSubinherited = False
@@ -255,11 +255,11 @@ Partial Public Class PermissionManager
             Next
 
 
-            setDirectoryInheritance(objDirectorySecurity, objDirectoryInfo)
+            setDirectoryController(objDirectorySecurity, objDirectoryInfo)
 
 
             If HasSubinherited = True Then
-                setInheritance(filepath, IsProtected)
+                CheckandAllowInheritance(filepath, IsProtected)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -288,10 +288,10 @@ Partial Public Class PermissionManager
                     TraverseRemoveDirectorySelectedAccountswithExactMatch(subfolder.FullName)
                 Next
                 SetStausTextnew(ApplySubFolderPath, DirectoryPath, "Removing the selected accounts with the selected permissions...", "")
-                RegisterSubFolderPermission("RemoveDirectorySelectedAccountswithExactMatch", DirectoryPath)
+                ProcessDirectoryforRevokePermissions("RemoveDirectorySelectedAccountswithExactMatch", DirectoryPath)
             Else
                 'Called Where there is No Sub-folders.
-                RegisterSubFolderPermission("RemoveDirectorySelectedAccountswithExactMatch", DirectoryPath)
+                ProcessDirectoryforRevokePermissions("RemoveDirectorySelectedAccountswithExactMatch", DirectoryPath)
             End If
 
         Catch ex As Exception
@@ -309,7 +309,7 @@ Partial Public Class PermissionManager
     Private Sub RemoveFileSelectedAccountswithExactMatch(ByVal filepath As String)
         Try
             Dim objFileInfo As FileInfo = New FileInfo(filepath)
-            RightsPositon = CollectSelectedPermissionforRevoke()
+            RightsPositon = CollectSelectedPermission()
 
 
             objFileSecurity = System.IO.File.GetAccessControl(filepath, AccessControlSections.Access)
@@ -369,10 +369,10 @@ Partial Public Class PermissionManager
                 End If
             Next
 
-            modifiyfilesecurity(objFileSecurity, objFileInfo)
+            setFilecontroller(objFileSecurity, objFileInfo)
 
             If HasSubinherited = True Then
-                setInheritance(filepath, IsProtected)
+                CheckandAllowInheritance(filepath, IsProtected)
             End If
 
         Catch ex As Exception
@@ -400,7 +400,7 @@ Partial Public Class PermissionManager
                 IsProtected = True
             End If
             ' The selected rights are read once per path and used for every entry on it.
-            RightsPositon = CollectSelectedPermissionforRevoke()
+            RightsPositon = CollectSelectedPermission()
             For Each AccessRule In objDirectorySecurity.GetAccessRules(True, False, GetType(SecurityIdentifier))
                 Try
                     If AccessRule.IsInherited = False Then
@@ -436,11 +436,11 @@ Partial Public Class PermissionManager
 
             Next
 
-            setDirectoryInheritance(objDirectorySecurity, objDirectoryInfo)
+            setDirectoryController(objDirectorySecurity, objDirectoryInfo)
 
 
             If HasSubinherited = True Then
-                setInheritance(filepath, IsProtected)
+                CheckandAllowInheritance(filepath, IsProtected)
             End If
 
 
@@ -468,7 +468,7 @@ Partial Public Class PermissionManager
                 IsProtected = True
             End If
 
-            RightsPositon = CollectSelectedPermissionforRevoke()
+            RightsPositon = CollectSelectedPermission()
 
             For Each AccessRule In objFileSecurity.GetAccessRules(True, False, GetType(SecurityIdentifier))
                 Try
@@ -506,10 +506,10 @@ Partial Public Class PermissionManager
 
             Next
 
-            modifiyfilesecurity(objFileSecurity, objFileInfo)
+            setFilecontroller(objFileSecurity, objFileInfo)
 
             If HasSubinherited = True Then
-                setInheritance(filepath, IsProtected)
+                CheckandAllowInheritance(filepath, IsProtected)
             End If
 
         Catch ex As Exception

@@ -176,7 +176,7 @@ Public Class frmPermissionsChangeHistory
         End If
         NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0
 
-        If NTFSSecurityManagementSuiteCommon.mGlob.gFennodexEvalType = NTFSSecurityManagementSuiteCommon.mGlob.FENNODEXEvalType.EvalOn Then
+        If NTFSSecurityManagementSuiteCommon.mGlob.gFennodexEvalType = NTFSSecurityManagementSuiteCommon.mGlob.FENNODEXEvalType.Evaluation Then
             bln1EvaluationMode = True
         Else
             bln1EvaluationMode = False
@@ -190,7 +190,7 @@ Public Class frmPermissionsChangeHistory
                 Report_Main = Nothing
                 FileStruct = Nothing
                 collection = Nothing
-                StartupModule.CheckEval(False, NTFSSecurityManagementSuiteCommon.mVariables.gstrCurrentModuleName, NTFSSecurityManagementSuiteCommon.mVariables.gstrCurrentModuleVersion)
+                mGlob.CheckEval(False, NTFSSecurityManagementSuiteCommon.mVariables.gstrCurrentModuleName, NTFSSecurityManagementSuiteCommon.mVariables.gstrCurrentModuleVersion)
                 collection = New Dictionary(Of String, String)
                 With collection
                     .Add("Report Name", ReportHeaderName)
@@ -274,7 +274,7 @@ ErrHandler:
         If e.Button = Windows.Forms.MouseButtons.Right Then
             dgvReportViewer.Focus()
             SetMenuFor("Grid", 0, 0)
-            dgvReportViewer.ContextMenuStrip = MainForm.cms_Reports
+            dgvReportViewer.ContextMenuStrip = MainForm.mnuContextMenu
             dgvReportViewer.ContextMenuStrip.Show(dgvReportViewer, New Point(e.X, e.Y))
             dgvReportViewer.ContextMenuStrip.Close()
         End If

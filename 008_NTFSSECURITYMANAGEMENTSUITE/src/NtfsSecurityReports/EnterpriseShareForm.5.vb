@@ -2,7 +2,7 @@ Imports Pelvera.DirectoryServices
 Imports Pelvera.Windows.Management
 Imports Pelvera.Windows.Application
 Namespace NtfsSecurityReports
-Partial Friend Class EnterpriseShareForm
+Partial Friend Class frmEnterpriseWithShares
     Inherits System.Windows.Forms.Form
 
     Private Sub HandleNodeMouseClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles tvwEnterprise.NodeMouseClick
@@ -88,15 +88,15 @@ Partial Friend Class EnterpriseShareForm
                         ' Profile nodes hold servers two levels down, and the lookup uses each
                         ' node's Name (its key), not its Text.
                         For Each ObjSubSubNode1 In objSubNode.Nodes
-                            ReportHelpers.GetComputerDomainName(ObjSubSubNode1.Name, Nothing, Nothing, True, Me.Handle.ToInt32(), "", "", Nothing)
+                            NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(ObjSubSubNode1.Name, Nothing, Nothing, True, Me.Handle.ToInt32(), "", "", Nothing)
                         Next
                     Next
                 ElseIf tvwNode.Tag = "domainname" Then
                     For Each objSubNode In tvwNode.Nodes
-                        ReportHelpers.GetComputerDomainName(objSubNode.Name, Nothing, Nothing, True, Me.Handle.ToInt32(), "", "", Nothing)
+                        NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(objSubNode.Name, Nothing, Nothing, True, Me.Handle.ToInt32(), "", "", Nothing)
                     Next
                 Else
-                    ReportHelpers.GetComputerDomainName(tvwNode.Name, Nothing, Nothing, True, Me.Handle.ToInt32(), "", "", Nothing)
+                    NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(tvwNode.Name, Nothing, Nothing, True, Me.Handle.ToInt32(), "", "", Nothing)
                 End If
             End If
 
@@ -118,7 +118,7 @@ Partial Friend Class EnterpriseShareForm
                     Application.DoEvents()
                     MainForm.msg.Text = ""
                 Else
-                    ReportHelpers.GetComputerDomainName(tvwNode.Name, Nothing, Nothing, True, Me.Handle.ToInt32(), "", "", Nothing)
+                    NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(tvwNode.Name, Nothing, Nothing, True, Me.Handle.ToInt32(), "", "", Nothing)
                 End If
             End If
         End If

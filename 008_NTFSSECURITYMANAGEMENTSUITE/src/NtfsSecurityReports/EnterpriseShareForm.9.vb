@@ -1,7 +1,7 @@
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
 Namespace NtfsSecurityReports
-Partial Friend Class EnterpriseShareForm
+Partial Friend Class frmEnterpriseWithShares
     Inherits System.Windows.Forms.Form
 
     Private Sub AddShareNode(ByVal strDomainName As String, ByVal strServerName As String, ByVal strShareName As String, ByRef tndDomain As TreeNode, ByVal blnEnumerateUsers As Boolean, ByVal blnEnumerateShareUsers As Boolean)
@@ -99,7 +99,7 @@ Partial Friend Class EnterpriseShareForm
                             ' becomes "SRV01" before "\\" is put in front of it.
                             strSImpleServerName = Mid(strSImpleServerName, InStr(strSImpleServerName, "\") + 1)
                         End If
-                        strServerNames = strServerNames & ReportHelpers.Quotes("\\" & strSImpleServerName) & ","
+                        strServerNames = strServerNames & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strSImpleServerName) & ","
                     Next
                 End If
             End If
@@ -115,7 +115,7 @@ Partial Friend Class EnterpriseShareForm
                 ' The share collection is rebuilt only when there is at least one server to query.
                 colSharedFoldersInfo = New Collection
 
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabases.Access Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objConnection = CreateObject("ADODB.Connection")
                     If ReportHelpers.OpenConnection(objConnection, strDBPasssword) Then
                         objRecordset = CreateObject("ADODB.Recordset")
@@ -137,7 +137,7 @@ Partial Friend Class EnterpriseShareForm
                         ' The connection is closed whether or not the recordset opened.
                         ReportHelpers.CloseConnection(objConnection)
                     End If
-                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabases.SQL Then
+                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                     If ReportHelpers.OpenDBConnectionEx(objConnection, strDBPasssword) Then
 
@@ -481,7 +481,7 @@ Partial Friend Class EnterpriseShareForm
             objUserProfileInfoObject.ErrorLogFile = NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
             objUserProfileInfoObject.AppPath = NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("", False)
 
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.BackEndDatabases.Access Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' On Access the database path is a file beside the application. On SQL Server it
                 ' is the configured database name.
                 objUserProfileInfoObject.DatabasePath = System.IO.Path.Combine(NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("", False), "SavedShareProfile.dat")
@@ -502,11 +502,11 @@ Partial Friend Class EnterpriseShareForm
 
     Private Sub LoadScanProfileComputers()
         Dim result As Boolean
-        Dim proScanProfileProperties As AppConstants.DialogResultChoice
+        Dim proScanProfileProperties As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogResultEnum
         Try
 
             Dim intScanProfileMode As Integer = 2
-            result = ReportHelpers.InvokeScanProfileMgr(CType(intScanProfileMode, AppConstants.DialogStyle), proScanProfileProperties, Nothing, "IsMissing", "IsMissing")
+            result = ReportHelpers.InvokeScanProfileMgr(CType(intScanProfileMode, NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogStyleEnum), proScanProfileProperties, Nothing, "IsMissing", "IsMissing")
             ' Nodes under "SCANROOTSlash" are cleared whatever the profile manager returns. If
             ' that root is missing, this throws and the Catch logs it.
             ReportTreeView.Nodes("SCANROOTSlash").Nodes.Clear()

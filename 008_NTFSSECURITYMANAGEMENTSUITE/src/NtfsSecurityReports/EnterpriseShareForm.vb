@@ -2,7 +2,7 @@ Imports NTFSSecurityManagementSuiteCommon
 Imports Microsoft.VisualBasic.Compatibility
 
 Namespace NtfsSecurityReports
-Partial Friend Class EnterpriseShareForm
+Partial Friend Class frmEnterpriseWithShares
     Inherits System.Windows.Forms.Form
 
 #Region "Enterprise Tab Controls"
@@ -27,7 +27,7 @@ Partial Friend Class EnterpriseShareForm
     ''' holding the chosen host input option. Any runtime error is logged, and control jumps to L0
     ''' so both ADO objects are still closed.
     ''' </summary>
-    Private Sub ApplyScanProfileToSelectedReports(ByRef reportsTree As Object, ByRef hostInputOption As AppConstants.HostInputSource, ByRef sourceName As String, ByRef listType As AppConstants.ComputerListType)
+    Private Sub ApplyScanProfileToSelectedReports(ByRef reportsTree As Object, ByRef hostInputOption As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum, ByRef sourceName As String, ByRef listType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum)
         On Error GoTo L1
         Dim nodeIndex As Short
 
@@ -45,7 +45,7 @@ Partial Friend Class EnterpriseShareForm
 
                 ' Deleting before inserting leaves at most one schedule row per tab. 128 is ADO's
                 ' adExecuteNoRecords, so no recordset is built for the delete.
-                ODBCcnnTemp.Execute("Delete from tblSchedules where [STab] = " & ReportHelpers.Quotes(tabName), , 128S)
+                ODBCcnnTemp.Execute("Delete from tblSchedules where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(tabName), , 128S)
 
                 ReportHelpers.SetReportHostInputOption(tabName, Nothing, True, hostInputOption, sourceName, listType)
 
@@ -91,7 +91,7 @@ L1:
         For nodeIndex As Short = 0 To reportsTree.Nodes.Count - 1
             Dim reportNode As Object = reportsTree.Nodes(nodeIndex)
             If reportNode.text = "Domains-Trust" Then
-                MsgBox("A Scan Profile cannot be applied to " & ReportHelpers.Quotes(reportsTree.Nodes(nodeIndex).Text) & " report.", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
+                MsgBox("A Scan Profile cannot be applied to " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(reportsTree.Nodes(nodeIndex).Text) & " report.", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
 
                 isValid = False
             End If
@@ -125,7 +125,7 @@ L1:
         ' Same guard as UpdateScanOptionButtons. The edit dialog only opens for a real profile.
         If cboScanProfiles.Items.Count > 0 AndAlso cboScanProfiles.SelectedIndex >= 0 AndAlso VB6.GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1 Then
             profileName = VB6.GetItemString(cboScanProfiles, cboScanProfiles.SelectedIndex)
-            ReportHelpers.InvokeScanProfileDialog(cboScanProfiles, profileName, AppConstants.DispositionMode.spDispositionEditExisting, returnedName, 1)
+            ReportHelpers.InvokeScanProfileDialog(cboScanProfiles, profileName, NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileCreationDispositionEnum.spDispositionEditExisting, returnedName, 1)
         End If
         ' Focus is only moved to a button the user can actually reach.
         If cmdEditProfile.Enabled And cmdEditProfile.Visible Then
@@ -141,7 +141,7 @@ L1:
             profileName = VB6.GetItemString(cboScanProfiles, cboScanProfiles.SelectedIndex)
         End If
         ' Unlike editing, this opens even with no usable selection. profileName then stays empty.
-        ReportHelpers.InvokeScanProfileDialog(cboScanProfiles, profileName, AppConstants.DispositionMode.spDispositionCreateNew, returnedName, 1)
+        ReportHelpers.InvokeScanProfileDialog(cboScanProfiles, profileName, NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileCreationDispositionEnum.spDispositionCreateNew, returnedName, 1)
     End Sub
 
     Private Sub LayoutScanOptionsLegacy(ByVal showSelection As Boolean, ByVal showScanOptions As Boolean)
@@ -324,7 +324,7 @@ L1:
         End If
         If isConnected Then
             ' This delete runs whenever the connection opened, whether or not the recordset did.
-            connection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & tablePrefix & "tblDomainSummaryHostsList] where [Domain Name] = " & ReportHelpers.Quotes(domainName), , 128S)
+            connection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & tablePrefix & "tblDomainSummaryHostsList] where [Domain Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(domainName), , 128S)
             If isRecordsetOpen Then
                 ' Consumes hostNames from index 1, since Collection is 1-based. The caller's
                 ' collection is empty afterwards.

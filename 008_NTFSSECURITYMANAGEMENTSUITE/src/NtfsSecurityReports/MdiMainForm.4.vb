@@ -3,12 +3,12 @@ Imports NTFSSecurityManagementSuiteCommon.ADConnectionManager
 Imports NTFSSuiteDomainScanner
 
 Namespace NtfsSecurityReports
-Partial Friend Class MdiMainForm
+Partial Friend Class MainForm
 	Inherits System.Windows.Forms.Form
 	
 	
 	Private Sub OpenScanProfiles()
-		Dim objNTFSProfile_Renamed As AppConstants.DialogResultChoice
+		Dim objNTFSProfile_Renamed As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogResultEnum
 		Try
 			Dim intProfileType As Integer
 			Dim cboProfiles As System.Windows.Forms.ComboBox = Nothing
@@ -127,20 +127,20 @@ Partial Friend Class MdiMainForm
 		lngCheckRecords = 0
 		
 		' Only 0 and 1 open a connection; any other value opens nothing and returns False.
-		If BackEndDatabase = 0 Then
+		If ADConnectionManager.BackEndDatabase = 0 Then
 			ADOConnection = CreateObject("ADODB.Connection")
 			blnOpenCon = OpenConnection(ADOConnection, GObj_DataHandler.DbName("ViewReport"))
-		ElseIf BackEndDatabase = 1 Then
+		ElseIf ADConnectionManager.BackEndDatabase = 1 Then
 			blnOpenCon = OpenDBConnectionEx(ADOConnection, GObj_DataHandler.SingleSQLDbName("ViewReport"))
 			strTableResName = GObj_DataHandler.GetTableResName("ViewReport")
 		End If
 		
 		If blnOpenCon Then
-			If BackEndDatabase = 0 Then
+			If ADConnectionManager.BackEndDatabase = 0 Then
 				ADORecordset = CreateObject("ADODB.Recordset")
 				strQuery = "Select * from [tblViewReport] Where TaskName like '<Copy Permissions>%' ORDER BY Date"
 				blnOpenRecordset = OpenRecordSet(ADORecordset, strQuery, ADOConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-			ElseIf BackEndDatabase = 1 Then
+			ElseIf ADConnectionManager.BackEndDatabase = 1 Then
 				' The table name gets the resource prefix from GetTableResName before
 				' tblViewReport.
 				strQuery = "Select * from [" & strTableResName & "tblViewReport] Where TaskName like '<Copy Permissions>%' ORDER BY Date"
@@ -159,7 +159,7 @@ Partial Friend Class MdiMainForm
 				End While
 				Return True
 			Else
-				If BackEndDatabase = 0 Then
+				If ADConnectionManager.BackEndDatabase = 0 Then
 					Call CloseRecordset(ADORecordset, True)
 				Else
 					Call CloseRecordsetEx(ADORecordset)
@@ -167,7 +167,7 @@ Partial Friend Class MdiMainForm
 			End If
 		End If
 		
-		If BackEndDatabase = 0 Then
+		If ADConnectionManager.BackEndDatabase = 0 Then
 			Call CloseConnection(ADOConnection)
 		Else
 			Call CloseDBConnectionEx(ADOConnection)
@@ -179,7 +179,7 @@ Partial Friend Class MdiMainForm
 	' Output      : Boolean Type
 	' Referrals   : CheckEval
 	' Purpose     : To check evalution status
-	Private Function EvaluateModuleLicenses(ByRef bAsk As AppConstants.DialogButton, ByRef bContinue As Boolean, ByRef bQuiet As Boolean) As Boolean
+	Private Function EvaluateModuleLicenses(ByRef bAsk As NTFSSecurityManagementSuiteCommon.mVariables.DialogButtonStyleEnum, ByRef bContinue As Boolean, ByRef bQuiet As Boolean) As Boolean
 		
 		Dim nCount As Short
 		
@@ -203,8 +203,8 @@ Partial Friend Class MdiMainForm
 			Call CheckEval(False, strModuleString, strModuleCode)
 			
 			' if not FULL or ONE TIME then set the flag to false.
-			If (gFennodexEvalType = FENNODEXEvalType.enTrial) Or (gFennodexEvalType = FENNODEXEvalType.enTimeLimited) Then
-				If (Not (gFennodexEvalType = FENNODEXEvalType.enFull)) And Not gblnEvalExpired Then
+			If (gFennodexEvalType = FENNODEXEvalType.Evaluation) Or (gFennodexEvalType = FENNODEXEvalType.Evaluation) Then
+				If (Not (gFennodexEvalType = FENNODEXEvalType.None)) And Not gblnEvalExpired Then
 					bContinue = False
 				End If
 			End If
@@ -216,7 +216,7 @@ Partial Friend Class MdiMainForm
 					GoTo NextModule
 				End If
 				
-				If (gFennodexEvalType = FENNODEXEvalType.enUserDefined) Then
+				If (gFennodexEvalType = FENNODEXEvalType.None) Then
 					bQuickScan = False
 				Else
 					bQuickScan = False
@@ -228,9 +228,9 @@ NextModule:
 		
 		' decide the ask flag.
 		If bQuickScan Then
-			bAsk = AppConstants.DialogButton.DialogButtonClose
+			bAsk = NTFSSecurityManagementSuiteCommon.mVariables.DialogButtonStyleEnum.DialogButtonClose
 		Else
-			bAsk = AppConstants.DialogButton.DialogButtonStart
+			bAsk = NTFSSecurityManagementSuiteCommon.mVariables.DialogButtonStyleEnum.DialogButtonStart
 		End If
 		
 		bQuiet = bQuickScan

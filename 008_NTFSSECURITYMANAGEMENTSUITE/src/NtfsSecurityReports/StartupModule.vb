@@ -35,9 +35,9 @@ Partial Friend Module StartupModule
     ''' Returns True unless the evaluation type is still None after the About dialog closes.
     ''' </summary>
     Public Function AskForRegister() As Boolean
-        frmAbout.ShowDialog()
-        ' Resetting the default instance means the next use of frmAbout creates a new form.
-        frmAbout = Nothing
+        AboutForm.ShowDialog()
+        ' Resetting the default instance means the next use of AboutForm creates a new form.
+        AboutForm = Nothing
         AskForRegister = IIf(mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.None, False, True)
     End Function
 
@@ -403,7 +403,7 @@ EH:
             MkDir(mGlob.CurrentPath("Settings", True))
         End If
 
-        AppConstants.gobjConnectionMGR = New ConnectionManager()
+        NTFSSecurityManagementSuiteCommon.mVariables.gobjConnectionMGR = New ConnectionManager()
         ReportHelpers.CreateScanProfileFromFavorites()
 
         GObj_DataHandler = New NTFSAuditorManager.DataHandler()
@@ -474,7 +474,7 @@ EH:
         End If
         objARKInfo = Nothing
 
-        If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Trial Then
+        If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Evaluation Then
         End If
         frmSplash.Refresh()
         MainForm.ISPrinterAvailable = False
@@ -729,7 +729,7 @@ EH:
             If objConnection.Tables.Count <= 0 Then
                 Return strStr
             End If
-            objRows = objConnection.Tables("Database Details").Select("[DATABASE]<>" & ReportHelpers.Quotes(""))
+            objRows = objConnection.Tables("Database Details").Select("[DATABASE]<>" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(""))
             For Each dr In objRows
                 strStr = dr("DATABASE").ToString()
                 blnIsWindows = CBool(dr("Iswindows").ToString())
@@ -768,7 +768,7 @@ EH:
             If objConnection.Tables.Count <= 0 Then
                 Return strStr
             End If
-            objRows = objConnection.Tables("Database Details").Select("[ShowModules]<>" & ReportHelpers.Quotes(""))
+            objRows = objConnection.Tables("Database Details").Select("[ShowModules]<>" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(""))
             For Each dr In objRows
                 strStr = dr("ShowModules").ToString()
                 Return strStr
@@ -802,7 +802,7 @@ EH:
             End If
             objConnection.ReadXml(FilePath)
             If objConnection.Tables.Count <= 0 Then Return blnIsReadSuceess
-            objRows = objConnection.Tables("Database Details").Select("[DATABASE]<>" & ReportHelpers.Quotes(""))
+            objRows = objConnection.Tables("Database Details").Select("[DATABASE]<>" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(""))
             For Each dr In objRows
                 strStr = dr("DATABASE").ToString()
                 LastlogonFilterDate = CInt(dr("LastlogonFilterDate"))
@@ -837,7 +837,7 @@ EH:
             End If
             objConnection.ReadXml(FilePath)
             If objConnection.Tables.Count <= 0 Then Return blnIsReadSuceess
-            objRows = objConnection.Tables("Database Details").Select("[DATABASE]<>" & ReportHelpers.Quotes(""))
+            objRows = objConnection.Tables("Database Details").Select("[DATABASE]<>" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(""))
             For Each dr In objRows
                 strStr = dr("DATABASE").ToString()
                 EnumMode = CInt(dr("EnumMode"))
@@ -871,7 +871,7 @@ EH:
             End If
             objConnection.ReadXml(FilePath)
             If objConnection.Tables.Count <= 0 Then Return blnIsReadSuceess
-            objRows = objConnection.Tables("Database Details").Select("[DATABASE]<>" & ReportHelpers.Quotes(""))
+            objRows = objConnection.Tables("Database Details").Select("[DATABASE]<>" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(""))
             For Each dr In objRows
                 strStr = dr("DATABASE").ToString()
                 If objConnection.Tables("Database Details").Columns.Contains("IsADDomainControllers") Then
@@ -1026,7 +1026,7 @@ EH:
         End If
         objARKInfo = Nothing
 
-        If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Trial Then
+        If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Evaluation Then
 
         End If
         MainForm.ISPrinterAvailable = False
