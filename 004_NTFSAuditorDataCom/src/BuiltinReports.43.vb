@@ -105,7 +105,7 @@ Partial Public Class BuiltinReports
     Private Function GetGroupMembersFromDcForGroup(ByVal node As DirectoryEntry, ByVal act As DirectoryEntry, ByVal parentEntry As DirectoryEntry, ByVal GP As String, ByVal depth As Integer, ByVal strServerName As String, Optional ByVal IsSubGroupEnabled As Boolean = False) As Object
 
         Dim blnDcFound As Boolean
-        Dim objDcOption As HfayH.oBU8f.r
+        Dim objDcOption As mVariables.ConMGRConnectionStatusEnum
         Dim intGroupToken As Integer = 0
         Dim objDomainInfo As Object
         Dim lstMembers As List(Of String) = New List(Of String)

@@ -82,7 +82,7 @@ Partial Public Class BuiltinReports
         Dim usersamName As String()
         Dim blnAssDC As Boolean = False
         Dim objDomainContext As Object = Nothing
-        Dim objDom As HfayH.oBU8f.r = Nothing
+        Dim objDom As mVariables.ConMGRConnectionStatusEnum = Nothing
         Dim enttyp As Integer = Nothing, exc As Object = Nothing
         Dim NetBiosName As Object = Nothing, blnGetDMinfo As Boolean = False
         Dim objctx As Object = Nothing
@@ -183,7 +183,7 @@ Partial Public Class BuiltinReports
         Dim usersamName As String()
         Dim blnAssDC As Boolean = False
         Dim objDomainContext As Object = Nothing
-        Dim objDom As HfayH.oBU8f.r = Nothing
+        Dim objDom As mVariables.ConMGRConnectionStatusEnum = Nothing
         Dim enttyp As Integer = Nothing, exc As Object = Nothing
         Dim NetBiosName As Object = Nothing, blnGetDMinfo As Boolean = False
         Dim objctx As Object = Nothing

@@ -240,7 +240,7 @@ Partial Public Class BuiltinReports
         Dim blnDomainFound As Boolean = False
         Dim blnDomainFlag As Boolean
         Dim blnSameDomain As Boolean = False
-        Dim udtDomainInfo As HfayH.oBU8f.r
+        Dim udtDomainInfo As mVariables.ConMGRConnectionStatusEnum
         Dim objDomainSearcher As Object = Nothing
         Dim objDomainResult As Object = Nothing
         Dim lstFolders As List(Of String) = New List(Of String)()

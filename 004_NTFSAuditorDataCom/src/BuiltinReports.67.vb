@@ -41,7 +41,7 @@ Partial Public Class BuiltinReports
         Dim blnIsAuditorDomainAccount As Boolean = False
         Dim blnIsMainAceipal As Boolean = False
         Dim blnIsAutoRidRange As Boolean
-        Dim objSearchResult As HfayH.oBU8f.r = Nothing
+        Dim objSearchResult As mVariables.ConMGRConnectionStatusEnum = Nothing
         Dim subRoot As Object = Nothing
         Dim objServerEntries As Object = Nothing
         Dim subSourceDomainName As Object = Nothing
@@ -266,7 +266,7 @@ Partial Public Class BuiltinReports
         Dim blnIsAuditorDomainAccount As Boolean = False
         Dim blnIsAutoRidRange As Boolean
         Dim blnTargetDomainSearched As Boolean = False
-        Dim objSearchResult As HfayH.oBU8f.r = Nothing
+        Dim objSearchResult As mVariables.ConMGRConnectionStatusEnum = Nothing
         Dim objServerEntries As Object = Nothing
         Dim subRoot As Object = Nothing
         Dim strSubFolders As List(Of String) = New List(Of String)

@@ -619,7 +619,7 @@ Partial Public Class BuiltinReports
 
         Dim lstFilesCollection As List(Of String) = New List(Of String)
         Dim objAuthType As Object = Nothing
-        Dim objOwnerSID As HfayH.oBU8f.r = Nothing
+        Dim objOwnerSID As mVariables.ConMGRConnectionStatusEnum = Nothing
         Dim objOwnerSID1 As Object = Nothing
         Dim blnFileGroup As Boolean = False
         Dim blnIsError As Boolean = False

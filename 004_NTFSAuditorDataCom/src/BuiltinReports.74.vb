@@ -21,7 +21,7 @@ Partial Public Class BuiltinReports
         Dim aceFlag As Boolean
         Dim domainPrefix As String
 
-        Dim connectionStatus As HfayH.oBU8f.r
+        Dim connectionStatus As mVariables.ConMGRConnectionStatusEnum
         Dim accountStatus As NTFSSecurityManagementSuiteCommon.AccountObjectStatus
         Dim retryConnectInfo As Object
         Dim connectionObject As Object
@@ -168,7 +168,7 @@ Partial Public Class BuiltinReports
                     End If
                 End If
 
-                connectionStatus = HfayH.oBU8f.r.ConMGRConnectionStatusNotConnected
+                connectionStatus = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected
                 connectFlag = True
                 If IsInteractive = "Y" Then
                     If Not String.IsNullOrEmpty(AssignedDomainName) Then
@@ -182,19 +182,19 @@ Partial Public Class BuiltinReports
                         loginStatus = xW9ZbZ.GetConnectionStatus(AssignedDomainName)
                         connectInfo = Nothing
                         If xW9ZbZ.GetConnectionObject(AssignedDomainName, connectInfo) Then
-                            OnDZoZ = connectInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyUserName)
-                            LfNrPZ = connectInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyPassword)
+                            OnDZoZ = connectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                            LfNrPZ = connectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                             connectInfo = Nothing
                         End If
                         ' If the login was cancelled, no connection is attempted.
-                        If Not (loginStatus = HfayH.oBU8f.ZFuRS.ConMGRPropertyLoginCanceled) Then
+                        If Not (loginStatus = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled) Then
                             bStHM = HfayH.HYMIw.ConnectToComputer(xW9ZbZ, AssignedDomainName, AssignedDomainController, "root\cimv2", OnDZoZ, LfNrPZ, connectionObject, connectFlag, MainWindowHandle, connectionStatus, credentialsChanged, connectionContext, isLocalBinding)
                             ' The connection step may replace the credentials, so they are read
                             ' again from the connection manager.
                             If credentialsChanged = True Then
                                 If xW9ZbZ.GetConnectionObject(AssignedDomainName, retryConnectInfo) Then
-                                    OnDZoZ = retryConnectInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyUserName)
-                                    LfNrPZ = retryConnectInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyPassword)
+                                    OnDZoZ = retryConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                                    LfNrPZ = retryConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                                     retryConnectInfo = Nothing
                                 End If
                             End If

@@ -327,7 +327,7 @@ Partial Public Class BuiltinReports
     Private Sub GetVulnerabilitiesShareSubFolderForDifferentPermissionsfromparentFolder(ByVal strSearchContainerPath As String, ByVal ShareFolder As String, ByVal blnSubFolder As Boolean, ByVal lngSubFolderlevel As Long, ByVal blnHideIdenticalPermissons As Boolean, ByVal strDomain As String)
         Dim blnInheritedOnly As Boolean
         Dim blnIncludeOwner As Boolean
-        Dim objstatus As HfayH.oBU8f.r
+        Dim objstatus As mVariables.ConMGRConnectionStatusEnum
         Dim lbAllAccountsSType As Object = Nothing
         Dim lblAllAccountSType As Object
         Dim objMemberShipCol As Object

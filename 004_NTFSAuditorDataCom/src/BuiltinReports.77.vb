@@ -25,7 +25,7 @@ Partial Public Class BuiltinReports
             AssignedDomainName = domainName
             strLoginName = String.Empty
             strLoginPassword = String.Empty
-            Dim connectionStatus As HfayH.oBU8f.r = HfayH.oBU8f.r.ConMGRConnectionStatusNotConnected
+            Dim connectionStatus As mVariables.ConMGRConnectionStatusEnum = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected
             If (IsInteractive = "Y") Then
                 If (Not String.IsNullOrEmpty(domainName)) Then
                     Call NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetUserNamePasswordForDomain(domainName, strLoginName, strLoginPassword)
@@ -36,33 +36,33 @@ Partial Public Class BuiltinReports
 
                 Dim cAODObject As Object = Nothing
                 If connectionManager.GetConnectionObject(domainName, cAODObject) Then
-                    strDCIPAddress = cAODObject.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyHostName)
-                    strLoginName = cAODObject.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyUserName)
-                    strLoginPassword = cAODObject.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyPassword)
+                    strDCIPAddress = cAODObject.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyHostName)
+                    strLoginName = cAODObject.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                    strLoginPassword = cAODObject.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                     cAODObject = Nothing
                 End If
 
-                If Not (credsInDLL = HfayH.oBU8f.ZFuRS.ConMGRPropertyLoginCanceled) Then
+                If Not (credsInDLL = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled) Then
 
-                    If Not (credsInDLL = HfayH.oBU8f.r.ConMGRConnectionStatusConnected) Then
+                    If Not (credsInDLL = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusConnected) Then
                         domainResult = HfayH.HYMIw.ConnectToComputer(connectionManager, domainName, strDCIPAddress, "root\cimv2", strLoginName, strLoginPassword, connectAsContext, isLocalDomain, MainWindowHandle, connectionStatus, domainCredsFailed, connectionObject, blnIsLocalBind)
                     End If
 
                     If domainCredsFailed Then
 
                         If connectionManager.GetConnectionObject(domainName, connectAsInfo) Then
-                            strDCIPAddress = connectAsInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyHostName)
-                            strLoginName = connectAsInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyUserName)
-                            strLoginPassword = connectAsInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyPassword)
+                            strDCIPAddress = connectAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyHostName)
+                            strLoginName = connectAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                            strLoginPassword = connectAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                             connectAsInfo = Nothing
                         End If
 
                     Else
 
                         If connectionManager.GetConnectionObject(AssignedDomainName, connectAsInfo) Then
-                            strDCIPAddress = connectAsInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyHostName)
-                            strLoginName = connectAsInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyUserName)
-                            strLoginPassword = connectAsInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyPassword)
+                            strDCIPAddress = connectAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyHostName)
+                            strLoginName = connectAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                            strLoginPassword = connectAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                             connectAsInfo = Nothing
                         End If
 
@@ -72,9 +72,9 @@ Partial Public Class BuiltinReports
 
                     connectAsInfo = New NTFSSecurityManagementSuiteCommon.ConnectAsInfo
                     If connectionManager.GetConnectionObject(AssignedDomainName, connectAsInfo) Then
-                        strDCIPAddress = connectAsInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyHostName)
-                        strLoginName = connectAsInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyUserName)
-                        strLoginPassword = connectAsInfo.GetInfo(HfayH.oBU8f.ZFuRS.ConMGRPropertyPassword)
+                        strDCIPAddress = connectAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyHostName)
+                        strLoginName = connectAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                        strLoginPassword = connectAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                     End If
 
                 End If

@@ -11,7 +11,7 @@ Imports System.Windows.Forms
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
 Namespace Global.HfayH
-Module mFunctions
+Module HYMIw
 #Region "TYPES AND ENUMS"
     ''' <summary>
     ''' Each value is a single bit, so types combine with Or into one mask. Workstation Or Server,
