@@ -250,20 +250,6 @@ Partial Public Class BuiltinReports
         End Try
     End Sub
 
-    ''' <summary>
-    ''' Escapes the characters that have meaning in an LDAP search filter, so a name is matched
-    ''' literally.
-    ''' </summary>
-    Private Function EscapeLdapFilterValue(ByVal i_strValue As String) As String
-        If String.IsNullOrEmpty(i_strValue) Then
-            Return i_strValue
-        End If
-        ' The backslash is replaced first; done later, it would re-escape the backslashes that
-        ' the other replacements insert. Example: "a*(b)" becomes "a\2a\28b\29". Null and
-        ' empty input are returned unchanged.
-        Return i_strValue.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(ChrW(0), "\00")
-    End Function
-
     Function ConnectDialog(ByVal strServerName As String, ByVal lngParentHandle As Long) As Boolean
         Dim nr As NETRESOURCE = Nothing
         Dim Result As Integer = 0
@@ -388,9 +374,6 @@ Partial Public Class BuiltinReports
         End Try
         Return blnSucceeded
     End Function
-
-    Private Sub GetFolderObjectEffectivePermission(i_strPermTrustee As String, i_strFolderName As String, i_blnExcludeInheritance As Boolean, i_strSkipadvancepermission As String)
-    End Sub
 
     Private Sub GetFileObjectEffectivePermission(i_strPermTrustee As String, i_strFileName As String, i_blnExcludeInheritance As Boolean, i_strSkipadvancepermission As String)
 

@@ -145,10 +145,6 @@ Partial Public Class BuiltinReports
         Return mblnSuccess
     End Function
 
-    Private Shared Sub AddTextParameter(ByVal cmd As SqlCommand, ByVal strName As String, ByVal strValue As String)
-        cmd.Parameters.Add(strName, SqlDbType.NVarChar).Value = If(strValue, String.Empty)
-    End Sub
-
 #Region "Function GetPathNameFromUNCPath()"
 
     ''' <summary>
