@@ -23,6 +23,7 @@ Public Class AuditorTests
 
     <Fact>
     Public Sub CheckDbCreatesTheReportsDatabase()
+        NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess
         Dim objData As New DataHandler()
         objData.GStr_Path = NewDataFolder()
 
@@ -35,6 +36,7 @@ Public Class AuditorTests
 
     <Fact>
     Public Sub ReportQueryRunsAgainstTheCheckDbSchema()
+        NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess
         Dim objData As New DataHandler()
         objData.GStr_Path = NewDataFolder()
         objData.CheckDb("Reports")
@@ -50,6 +52,14 @@ Public Class AuditorTests
         Assert.False(objRecords.EOF)
         Assert.Equal("Read", objRecords.Fields("Security").Value)
         objConnection.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ReportCatalogueSortsPermissionReportsIntoTheirCategory()
+        Dim objReports As New Reports()
+        Assert.Equal(2S, objReports.GetReportCategoryIDForReport("Report222"))
+        Assert.Equal(1S, objReports.GetReportCategoryIDForReport("Report300"))
+        Assert.Equal(New String() {"Permissions"}, objReports.GetReportCategoryNamesForID(2))
     End Sub
 
 End Class
