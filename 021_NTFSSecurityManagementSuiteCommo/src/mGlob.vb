@@ -541,7 +541,21 @@ Partial Public Module mGlob
     ''' Only one window can be locked at a time. Passing 0 unlocks it.
     ''' </summary>
     <System.Runtime.InteropServices.DllImportAttribute("user32", EntryPoint:="LockWindowUpdate", ExactSpelling:=True, CharSet:=System.Runtime.InteropServices.CharSet.Ansi, SetLastError:=True)>
+    Private Function LockWindowUpdateNative(ByVal hwndLock As Integer) As Integer
+    End Function
+
+    ''' <summary>
+    ''' Where user32 is absent (Mono on Linux) redrawing is simply not frozen and 0 is returned, so
+    ''' the tree fills that lock and unlock around their work, also in their error exits, run on.
+    ''' </summary>
     Public Function LockWindowUpdate(ByVal hwndLock As Integer) As Integer
+        Try
+            Return LockWindowUpdateNative(hwndLock)
+        Catch ex As DllNotFoundException
+            Return 0
+        Catch ex As EntryPointNotFoundException
+            Return 0
+        End Try
     End Function
 
     <System.Runtime.InteropServices.DllImportAttribute("user32", EntryPoint:="SetParent", ExactSpelling:=True, CharSet:=System.Runtime.InteropServices.CharSet.Ansi, SetLastError:=True)>
