@@ -6,8 +6,9 @@ Namespace NTFSSuiteDomainScanner
 ''' end) or the SCPRCOMP tables of the SQL Server database: tblSavedProfiles holds each profile's
 ''' name and type, tblSavedProfileDetails its domains, computers and OS filter. A profile picked in
 ''' the profile manager is handed back through ApplyProfile, DialogResult and GetProfileName.
+''' COM clients create it as "NTFSSecDomainScannerHelper.ScanProfileHelper".
 ''' </summary>
-Public Class ScanProfile
+<System.Runtime.InteropServices.ProgId("NTFSSecDomainScannerHelper.ScanProfileHelper")> Public Class ScanProfile
     Private Const MODULE_NAME As String = "ScanProfile"
 
     Private mAppPath As String = String.Empty
