@@ -296,7 +296,7 @@ Filterowners4:
 
             Dim user As String = GetCheckedItem
             Dim computername As String = ""
-            DataAccessLayer.DatabaseHelper.GetComputerNameFromUncPath(user, computername)
+            mGlob.GetComputerNameFromUncPath(user, computername)
             TranslateAccountSid(securityid, computername, strRights, " ")
             ' Unresolved accounts get their SID appended so that two different unknown accounts
             ' stay distinguishable in the list.
@@ -333,7 +333,7 @@ Filterowners4:
             Dim securityid As SecurityIdentifier = DirectCast(objAccessRule.IdentityReference, SecurityIdentifier)
             Dim user As String = GetCheckedItem
             Dim computername As String = ""
-            DataAccessLayer.DatabaseHelper.GetComputerNameFromUncPath(user, computername)
+            mGlob.GetComputerNameFromUncPath(user, computername)
             TranslateAccountSid(securityid, computername, strRights, " ")
             If (strRights = "Unknown Account") Then
                 strRights = "Unknown Account(" & securityid.ToString() & ")"

@@ -103,7 +103,7 @@ Partial Public Class FrmCopyPermissionsWizard
                 End If
             ElseIf e.ColumnIndex = 1 And (SourceGrid.Rows(e.RowIndex).Cells(1).Value = "Click here to add shared folder") Then
                 'ADD new row & select the shares
-                DataAccessLayer.DatabaseHelper.IsInputAlreadyGiven = True
+                NtfsSecurityReports.ReportHelpers.IsInputAlreadyGiven = True
                 Dim FileServerForm As New frmShareSelection
                 FileServerForm.FileServerNotRequire = True
                 Dim objDialogResult As New DialogResult

@@ -117,7 +117,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
             ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called whatever
             ' the back end is. Only the one chosen by BackEndDatabase = 0 is passed on.
-            If HasPendingStatus(strArryReportInfo, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = 0, DataAccessLayer.ReportDataContext.GObj_DataHandler.DbName("Enumerator"), DataAccessLayer.ReportDataContext.GObj_DataHandler.SingleSQLDbName("Enumerator")), DataAccessLayer.ReportDataContext.GObj_DataHandler.GetTableResName("Enumerator")) Then
+            If HasPendingStatus(strArryReportInfo, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = 0, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) Then
                 ' Domain credentials are collected only when HasPendingStatus returns True.
                 CollectDomainCredentials(strArryReportInfo)
             End If
@@ -136,7 +136,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
-            If HasPendingStatus(strArryReportInfo, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = 0, DataAccessLayer.ReportDataContext.GObj_DataHandler.DbName("Enumerator"), DataAccessLayer.ReportDataContext.GObj_DataHandler.SingleSQLDbName("Enumerator")), DataAccessLayer.ReportDataContext.GObj_DataHandler.GetTableResName("Enumerator")) Then
+            If HasPendingStatus(strArryReportInfo, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = 0, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) Then
                 CollectDomainCredentials(strArryReportInfo)
             End If
 
@@ -261,7 +261,7 @@ Partial Public Class FrmCopyPermissionsWizard
             If Not hGrid Is Nothing Then
                 Err.Clear()
                 ' A row is added only when ListItemPresentBR returns False for this folder.
-                If Not DataAccessLayer.DatabaseHelper.ListItemPresentBR(hGrid, strFolder) Then
+                If Not NtfsSecurityReports.ReportHelpers.ListItemPresentBR(hGrid, strFolder) Then
                     If arrFolders Is Nothing Then
                         Err.Clear()
                         Dim objSharedFolderInfo As New SharedFolderInfo
@@ -390,7 +390,7 @@ Partial Public Class FrmCopyPermissionsWizard
                 End If
 
             ElseIf Not blnIsCancelled AndAlso (Not String.IsNullOrEmpty(strComputerName) AndAlso PresentNode.Tag = "ShareList") Then
-                DataAccessLayer.DatabaseHelper.GetSavedShareFolders(PresentNode.Text, sharesProfiles)
+                NtfsSecurityReports.ReportHelpers.GetSavedShareFolders(PresentNode.Text, sharesProfiles)
                 ' sharesProfiles is a new list on every call, so _profileShares and
                 ' IsTargetGridMode reflect the last ShareList node reached in the walk.
                 _profileShares = sharesProfiles

@@ -28,13 +28,13 @@ Public Class HighlightData
 
     End Sub
     ''' <summary>
-    ''' Permissions come from the caller, account categories from DatabaseHelper.SelectedCategory;
+    ''' Permissions come from the caller, account categories from ReportHelpers.SelectedCategory;
     ''' both are ticked again on Load.
     ''' </summary>
     Public Sub New(ByVal SelectedItems As String)
         InitializeComponent()
         Me.PermissionItemselected = SelectedItems
-        Me.AccountCategoryselected = DataAccessLayer.DatabaseHelper.SelectedCategory
+        Me.AccountCategoryselected = NtfsSecurityReports.ReportHelpers.SelectedCategory
     End Sub
 
     ''' <summary>

@@ -5,7 +5,7 @@ Imports System.DirectoryServices
 Imports System.IO
 Imports NTFSSecurityManagementSuiteCommon
 Imports System.ServiceProcess
-Imports NTFSSECURITYMANAGEMENTSUITE.DataAccessLayer
+Imports NtfsSecurityReports
 Imports System.Security.Principal
 Imports System.Security.AccessControl
 Imports Pelvera.Windows.Application.UI
@@ -45,7 +45,7 @@ Partial Public Class frmApplyCAP
         gridHandle = objgrid.Handle
         ' Stops the grid from repainting while rows are added. It must be released with
         ' LockWindowUpdate(0) before leaving, or the grid stays frozen.
-        DatabaseHelper.LockWindowUpdate(gridHandle.ToInt32)
+        ReportHelpers.LockWindowUpdate(gridHandle.ToInt32)
         ' Reset on every load so the evaluation-limit message can appear again on the next load,
         ' but only once within it.
         Me._evalLimitShown = False
@@ -71,10 +71,10 @@ Partial Public Class frmApplyCAP
         If isConnected Then
             If ADConnectionManager.BackEndDatabase = 0 Then
                 recordset = CreateObject("ADODB.Recordset")
-                sqlQuery = "Select * from [tblApplyCAPSharedFoldersList] where [TaskName] = " & DatabaseHelper.Quotes(taskName)
-                isRecordsetOpened = OpenRecordSet(recordset, sqlQuery, connection, DatabaseHelper.CursorTypes.adOpenForwardOnly, DatabaseHelper.LockTypes.adLockReadOnly)
+                sqlQuery = "Select * from [tblApplyCAPSharedFoldersList] where [TaskName] = " & mGlob.Quotes(taskName)
+                isRecordsetOpened = OpenRecordSet(recordset, sqlQuery, connection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                sqlQuery = "Select * from [" & myParentFolder & "tblApplyCAPSharedFoldersList] where [TaskName] = " & DatabaseHelper.Quotes(taskName)
+                sqlQuery = "Select * from [" & myParentFolder & "tblApplyCAPSharedFoldersList] where [TaskName] = " & mGlob.Quotes(taskName)
                 isRecordsetOpened = OpenRecordsetEx(connection, recordset, sqlQuery)
             End If
 
@@ -137,7 +137,7 @@ Partial Public Class frmApplyCAP
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     CloseRecordset(recordset)
                 Else
-                    Call DatabaseHelper.CloseRecordsetEx(recordset)
+                    Call ReportHelpers.CloseRecordsetEx(recordset)
 
                 End If
             End If
@@ -148,7 +148,7 @@ Partial Public Class frmApplyCAP
             End If
         End If
 
-        DatabaseHelper.LockWindowUpdate(0)
+        ReportHelpers.LockWindowUpdate(0)
         Cursor.Current = Cursors.Default
     End Sub
 #End Region
@@ -166,13 +166,13 @@ Partial Public Class frmApplyCAP
 
                 ' The existing row for this task is deleted first so each task keeps a single
                 ' report row. If the insert below fails, the task has no report row at all.
-                Call DatabaseHelper.DeleteTableRows("tblApplyCAPSearchReports", GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & DatabaseHelper.Quotes(capName))
+                Call ReportHelpers.DeleteTableRows("tblApplyCAPSearchReports", GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & mGlob.Quotes(capName))
 
 
                 connection = CreateObject("ADODB.Connection")
                 isConnected = OpenConnection(connection, GObj_DataHandler.DbName("Permission Manager"))
             Else
-                Call DatabaseHelper.ZapSQLTable("[PermissionManagertblApplyCAPSearchReports]", GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & DatabaseHelper.Quotes(capName))
+                Call ReportHelpers.ZapSQLTable("[PermissionManagertblApplyCAPSearchReports]", GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & mGlob.Quotes(capName))
                 isConnected = OpenDBConnectionEx(connection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
 
@@ -183,7 +183,7 @@ Partial Public Class frmApplyCAP
                     recordset = CreateObject("ADODB.Recordset")
                     ' The condition 1=2 returns no rows. It opens an empty recordset with the
                     ' table's columns, ready for AddNew.
-                    isRecordsetOpened = OpenRecordSet(recordset, "Select * from [tblApplyCAPSearchReports] where 1=2", connection, DatabaseHelper.CursorTypes.adOpenForwardOnly, DatabaseHelper.LockTypes.adLockOptimistic)
+                    isRecordsetOpened = OpenRecordSet(recordset, "Select * from [tblApplyCAPSearchReports] where 1=2", connection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 Else
                     isRecordsetOpened = OpenRecordsetEx(connection, recordset, "Select * from [PermissionManagertblApplyCAPSearchReports] where 1=2")
                 End If
@@ -208,7 +208,7 @@ Partial Public Class frmApplyCAP
 
                         CloseRecordset(recordset)
                     Else
-                        Call DatabaseHelper.CloseRecordsetEx(recordset)
+                        Call ReportHelpers.CloseRecordsetEx(recordset)
                     End If
                 End If
                 If ADConnectionManager.BackEndDatabase = 0 Then

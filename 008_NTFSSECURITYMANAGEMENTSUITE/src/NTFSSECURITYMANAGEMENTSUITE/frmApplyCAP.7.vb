@@ -37,7 +37,7 @@ Partial Public Class frmApplyCAP
                         End If
                     End If
                 ElseIf e.ColumnIndex = 0 And FolderGrid.Rows(e.RowIndex).Cells(0).Value = "Click here to add shared folder" Then
-                    DataAccessLayer.DatabaseHelper.IsInputAlreadyGiven = True
+                    NtfsSecurityReports.ReportHelpers.IsInputAlreadyGiven = True
                     Dim frmShareSelection1 As New frmShareSelection
                     Dim objResult As New System.Windows.Forms.DialogResult
                     ' blnNotEnumerateShare is set through the form's default instance, not on
@@ -57,7 +57,7 @@ Partial Public Class frmApplyCAP
                         ' objStatusUpdater.
                         If frmShareSelection1.SelectedButtonIndex = 0 Then
                             For Each row As DataGridViewRow In frmShareSelection1.ShareGrid.Rows
-                                DataAccessLayer.DatabaseHelper.GetComputerNameFromUncPath(row.Cells(0).Value, strComputerName)
+                                mGlob.GetComputerNameFromUncPath(row.Cells(0).Value, strComputerName)
                                 AddShareRow(FolderGrid, row.Cells(0).Value, _pendingFolders, row.Tag, blnFolderAlreadyExists)
                             Next
                         ElseIf frmShareSelection1.SelectedButtonIndex = 2 Then
@@ -136,7 +136,7 @@ Partial Public Class frmApplyCAP
         Dim strQuery As String = String.Empty
         Try
             cn = CreateObject("ADODB.Connection")
-            IsValidSearchReport = DataAccessLayer.DatabaseHelper.OpenConnection(cn, DataAccessLayer.ReportDataContext.GObj_DataHandler.DbName("Permission Manager"))
+            IsValidSearchReport = NtfsSecurityReports.ReportHelpers.OpenConnection(cn, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Permission Manager"))
             If IsValidSearchReport = True Then
                 rs = CreateObject("ADODB.Recordset")
                 Dim cmd As Object = CreateObject("ADODB.Command")
@@ -162,14 +162,14 @@ Partial Public Class frmApplyCAP
             ' Access and the other backend use different close helpers for both the recordset and
             ' the connection, so keep each pair matched to the backend.
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-                DataAccessLayer.DatabaseHelper.CloseRecordset(rs, True)
+                NtfsSecurityReports.ReportHelpers.CloseRecordset(rs, True)
             Else
-                DataAccessLayer.DatabaseHelper.CloseRecordsetEx(rs)
+                NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(rs)
             End If
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-                DataAccessLayer.DatabaseHelper.CloseConnection(cn)
+                NtfsSecurityReports.ReportHelpers.CloseConnection(cn)
             Else
-                DataAccessLayer.DatabaseHelper.CloseDBConnectionEx(cn)
+                NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(cn)
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmApplyCAPWizard", "IsValidSearchReport")
@@ -200,7 +200,7 @@ Partial Public Class frmApplyCAP
     End Sub
 
     Private Sub ShowProfileTip(ByVal sender As Object, ByVal e As System.EventArgs)
-        DataAccessLayer.DatabaseHelper.ShowTipForUserProfile(ToolTipTwo, ScanProfileCombo, ScanProfileCombo)
+        NtfsSecurityReports.ReportHelpers.ShowTipForUserProfile(ToolTipTwo, ScanProfileCombo, ScanProfileCombo)
     End Sub
 
     Private Sub ShowImportTip(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -252,7 +252,7 @@ Partial Public Class frmApplyCAP
 
         ' And does not short-circuit, so IsAnySharedFolderSelectedInListviewBR runs even when
         ' there is only one row. Next needs more than one row and that check to pass.
-        NextButton.Enabled = (FolderGrid.Rows.Count > 1 And DataAccessLayer.DatabaseHelper.IsAnySharedFolderSelectedInListviewBR(FolderGrid))
+        NextButton.Enabled = (FolderGrid.Rows.Count > 1 And NtfsSecurityReports.ReportHelpers.IsAnySharedFolderSelectedInListviewBR(FolderGrid))
 
     End Sub
 

@@ -17,10 +17,10 @@ Partial Public Class frmBRWizard
 
         If ADConnectionManager.BackEndDatabase = 0 Then
             dbcn = CreateObject("ADODB.Connection")
-            isOpened = DataAccessLayer.DatabaseHelper.OpenConnection(dbcn, DataAccessLayer.ReportDataContext.GObj_DataHandler.DbName("Reports"))
+            isOpened = NtfsSecurityReports.ReportHelpers.OpenConnection(dbcn, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Reports"))
 
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            If DataAccessLayer.DatabaseHelper.OpenDBConnectionEx(dbcn, ADConnectionManager.GetSQLDBName()) Then
+            If NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(dbcn, ADConnectionManager.GetSQLDBName()) Then
                 isOpened = True
             End If
         End If
@@ -29,7 +29,7 @@ Partial Public Class frmBRWizard
         If isOpened Then
             If ADConnectionManager.BackEndDatabase = 0 Then
                 rs = CreateObject("ADODB.Recordset")
-                DataAccessLayer.DatabaseHelper.OpenRecordSet(rs, "select * from tblReportConfig", dbcn, DataAccessLayer.DatabaseHelper.CursorTypes.adOpenDynamic, DataAccessLayer.DatabaseHelper.LockTypes.adLockPessimistic)
+                NtfsSecurityReports.ReportHelpers.OpenRecordSet(rs, "select * from tblReportConfig", dbcn, NtfsSecurityReports.ReportHelpers.CursorTypes.adOpenDynamic, NtfsSecurityReports.ReportHelpers.LockTypes.adLockPessimistic)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                 mGlob.OpenRecordsetEx(dbcn, rs, "select * from [" & ADConnectionManager.GetSQLTablesName() & "BRtblReportConfig]")
             End If
@@ -102,11 +102,11 @@ Partial Public Class frmBRWizard
             ' Recordset and connection must be closed with the helpers that match the backend that
             ' opened them.
             If ADConnectionManager.BackEndDatabase = 0 Then
-                DataAccessLayer.DatabaseHelper.CloseRecordset(rs, True)
-                DataAccessLayer.DatabaseHelper.CloseConnection(dbcn)
+                NtfsSecurityReports.ReportHelpers.CloseRecordset(rs, True)
+                NtfsSecurityReports.ReportHelpers.CloseConnection(dbcn)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                DataAccessLayer.DatabaseHelper.CloseRecordsetEx(rs)
-                DataAccessLayer.DatabaseHelper.CloseDBConnectionEx(dbcn)
+                NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(rs)
+                NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(dbcn)
             End If
 
         End If
@@ -185,8 +185,8 @@ Partial Public Class frmBRWizard
         End If
 
         Dim objColl As Object = New NTFSAuditorManager.Reports
-        objColl.GObj_DataHandler = DataAccessLayer.ReportDataContext.GObj_DataHandler
-        DataAccessLayer.ReportDataContext.GObj_DataHandler.GStr_Tab = "Reports-" & _reportSelection.ReportKey
+        objColl.GObj_DataHandler = NtfsSecurityReports.StartupModule.GObj_DataHandler
+        NtfsSecurityReports.StartupModule.GObj_DataHandler.GStr_Tab = "Reports-" & _reportSelection.ReportKey
 
         Flg = objColl.IsCriteriaRequiredToCollect(_reportSelection.ReportKey)
         If Flg Then ' Is list required to store ourself on database?
@@ -262,7 +262,7 @@ Partial Public Class frmBRWizard
                 _reportSelection.ServerUserNameList = varSUsernams
                 _reportSelection.ServerPasswordList = varSPassword
 
-                DataAccessLayer.DatabaseHelper.LockWindowUpdate(0)
+                NtfsSecurityReports.ReportHelpers.LockWindowUpdate(0)
                 Close()
             End If
         Else
@@ -278,11 +278,11 @@ Partial Public Class frmBRWizard
             _reportSelection.GroupsList = Grps
             _reportSelection.IsDialogCancelled = False
 
-            DataAccessLayer.DatabaseHelper.LockWindowUpdate(0)
+            NtfsSecurityReports.ReportHelpers.LockWindowUpdate(0)
             Close()
         End If
         ' This runs even after Close, so MergeColumn2 is still copied back.
-        DataAccessLayer.ReportDataContext.gblnSortColumn2 = objColl.MergeColumn2
+        NtfsSecurityReports.StartupModule.gblnSortColumn2 = objColl.MergeColumn2
         objColl = Nothing
         System.Windows.Forms.Cursor.Current = Cursors.Default
         Erase varServers
@@ -311,8 +311,8 @@ Partial Public Class frmBRWizard
         Dim objColl As Object = New NTFSAuditorManager.Reports
         Dim strCriteriaArray() As String
 
-        objColl.GObj_DataHandler = DataAccessLayer.ReportDataContext.GObj_DataHandler
-        DataAccessLayer.ReportDataContext.GObj_DataHandler.GStr_Tab = "Reports-" & _reportSelection.ReportKey
+        objColl.GObj_DataHandler = NtfsSecurityReports.StartupModule.GObj_DataHandler
+        NtfsSecurityReports.StartupModule.GObj_DataHandler.GStr_Tab = "Reports-" & _reportSelection.ReportKey
         strCriteriaArray = VB6.CopyArray(objColl.GetCriteria1())
 
         For cnt1 = 0 To UBound(strCriteriaArray)
@@ -420,7 +420,7 @@ Partial Public Class frmBRWizard
         If (nd.FirstNode.ImageKey = "torch") Then
             My.Forms.MainForm.msg.Text = "Searching servers in '" & nd.Text & "' domain..."
 
-            DataAccessLayer.DatabaseHelper.FillTreeWithComputersEX(tvwDomServers, nd, False, "unchecked", "", True)
+            NtfsSecurityReports.ReportHelpers.FillTreeWithComputersEX(tvwDomServers, nd, False, "unchecked", "", True)
 
             ' Pending messages are processed before the status text is cleared.
             Application.DoEvents()

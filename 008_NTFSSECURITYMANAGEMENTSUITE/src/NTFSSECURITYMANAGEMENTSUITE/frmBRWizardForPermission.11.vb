@@ -68,7 +68,7 @@ Partial Public Class frmBRWizardForPermission
             tstrDbFullResPath = StartupModule.GObj_DataHandler.GetTableResName("Reports")
         End If
 
-        ' The folder value is quoted by ReportHelpers.Quotes. The table name is built from the SQL
+        ' The folder value is quoted by mGlob.Quotes. The table name is built from the SQL
         ' table prefix plus the resource path, which is empty for backend 0.
         sSQL = "Select * from [" & ADConnectionManager.GetSQLTablesName() & tstrDbFullResPath & "tblSharedFoldersList] where [ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strCurrentFolder)
         If blnToggle Then 'Opens the recordset.

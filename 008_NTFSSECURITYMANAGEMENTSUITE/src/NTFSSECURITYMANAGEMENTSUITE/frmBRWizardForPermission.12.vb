@@ -1,5 +1,5 @@
 Imports NTFSSecurityManagementSuiteCommon
-Imports NTFSSECURITYMANAGEMENTSUITE.DataAccessLayer
+Imports NtfsSecurityReports
 Namespace NTFSSECURITYMANAGEMENTSUITE
 Partial Public Class frmBRWizardForPermission
     Inherits System.Windows.Forms.Form
@@ -21,26 +21,26 @@ Partial Public Class frmBRWizardForPermission
             ' Each close below must take the same branch as the open here.
             If ADConnectionManager.BackEndDatabase = 0 Then
                 objConn = CreateObject("ADODB.Connection")
-                blnOK = DatabaseHelper.OpenConnection(objConn, strDBName)
+                blnOK = ReportHelpers.OpenConnection(objConn, strDBName)
             Else
-                blnOK = DatabaseHelper.OpenDBConnectionEx(objConn, strDBName)
+                blnOK = ReportHelpers.OpenDBConnectionEx(objConn, strDBName)
             End If
             If blnOK = True Then
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     objRs = CreateObject("ADODB.Recordset")
-                    blnRSOpen = DatabaseHelper.OpenRecordSet(objRs, "Select * from [tblAccountsList] where [Reportid]= " & DatabaseHelper.Quotes(strReportID), objConn, DatabaseHelper.CursorTypes.adOpenForwardOnly, DatabaseHelper.LockTypes.adLockOptimistic)
+                    blnRSOpen = ReportHelpers.OpenRecordSet(objRs, "Select * from [tblAccountsList] where [Reportid]= " & mGlob.Quotes(strReportID), objConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 Else
                     ' On the non-zero back end the table name gets the GetSQLTablesName prefix
                     ' plus strResName. For example, prefix "p_" and strResName "r" give
                     ' [p_rtblAccountsList].
-                    blnRSOpen = mGlob.OpenRecordsetEx(objConn, objRs, "Select * from [" & ADConnectionManager.GetSQLTablesName & strResName & "tblAccountsList] where [Reportid]= " & DatabaseHelper.Quotes(strReportID))
+                    blnRSOpen = mGlob.OpenRecordsetEx(objConn, objRs, "Select * from [" & ADConnectionManager.GetSQLTablesName & strResName & "tblAccountsList] where [Reportid]= " & mGlob.Quotes(strReportID))
                 End If
                 If blnRSOpen = True Then
                     Do Until objRs.Eof
                         ' Accounts already in the grid and "Same as parent", matched in any case,
                         ' are skipped. Both tests run on every row because And does not
                         ' short-circuit.
-                        If DatabaseHelper.ListItemPresentBR(objListView, objRs("Account Name").Value) = False And (Not String.Equals(objRs("Account Name").Value, "Same as parent", StringComparison.InvariantCultureIgnoreCase)) Then
+                        If ReportHelpers.ListItemPresentBR(objListView, objRs("Account Name").Value) = False And (Not String.Equals(objRs("Account Name").Value, "Same as parent", StringComparison.InvariantCultureIgnoreCase)) Then
                             intRow = objListView.Rows.Add()
                             objListView.Rows(intRow).Cells(0).Value = objRs("Account Name").Value
                             ' Column 2 holds the Remove link, and the click and mouse-move
@@ -52,15 +52,15 @@ Partial Public Class frmBRWizardForPermission
                         objRs.MoveNext()
                     Loop
                     If ADConnectionManager.BackEndDatabase = 0 Then
-                        DatabaseHelper.CloseRecordset(objRs, True)
+                        ReportHelpers.CloseRecordset(objRs, True)
                     Else
-                        DatabaseHelper.CloseRecordsetEx(objRs)
+                        ReportHelpers.CloseRecordsetEx(objRs)
                     End If
                 End If
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    DatabaseHelper.CloseConnection(objConn)
+                    ReportHelpers.CloseConnection(objConn)
                 Else
-                    DatabaseHelper.CloseDBConnectionEx(objConn)
+                    ReportHelpers.CloseDBConnectionEx(objConn)
                 End If
             End If
         Catch ex As Exception
@@ -126,7 +126,7 @@ Partial Public Class frmBRWizardForPermission
                         End If
                     End If
                 ElseIf e.ColumnIndex = 0 And grdFolders.Rows(e.RowIndex).Cells(0).Value = "Click here to add server or shared folder" Then
-                    DatabaseHelper.IsInputAlreadyGiven = True
+                    ReportHelpers.IsInputAlreadyGiven = True
                     Dim frmEdit As New frmShareSelection
                     frmShareSelection.blnNotEnumerateShare = True
                     Dim dlg As DialogResult = Nothing
@@ -143,7 +143,7 @@ Partial Public Class frmBRWizardForPermission
                                 Path = Trim(frmEdit.DomainComboBox.Text)
                                 ' Exit Sub on a duplicate path leaves before UpdateControlStates
                                 ' at the end, so control states are not refreshed for this click.
-                                If DatabaseHelper.ListItemPresentBR(grdFolders, Path) Then
+                                If ReportHelpers.ListItemPresentBR(grdFolders, Path) Then
                                     MsgBox("The specified share/folder UNC path already exists in the list.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
                                     Exit Sub
                                 Else
@@ -256,7 +256,7 @@ Partial Public Class frmBRWizardForPermission
                         If frmEdit.SelectedButtonIndex = 0 Then
                             For Each objItem As DataGridViewRow In frmEdit.SelectedAccountsGrid.Rows
                                 strAccountName = objItem.Cells(0).Value
-                                If DatabaseHelper.ListItemPresentBR(grdSelectedAccounts, strAccountName) = False Then
+                                If ReportHelpers.ListItemPresentBR(grdSelectedAccounts, strAccountName) = False Then
                                     intRow = grdSelectedAccounts.Rows.Add()
                                     ' Names added here are stored in lower case, while names
                                     ' loaded by LoadSelectedAccountsListToListView keep the
@@ -269,7 +269,7 @@ Partial Public Class frmBRWizardForPermission
                                     Dim strMessage As String
                                     ' One message is shown per duplicate, and the loop goes on
                                     ' with the remaining accounts.
-                                    strMessage = DatabaseHelper.Quotes(strAccountName) + " already exists in the list."
+                                    strMessage = mGlob.Quotes(strAccountName) + " already exists in the list."
                                     MessageBox.Show(strMessage, mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 End If
                             Next

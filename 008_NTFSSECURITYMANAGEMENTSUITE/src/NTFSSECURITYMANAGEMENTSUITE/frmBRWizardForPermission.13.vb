@@ -47,7 +47,7 @@ Partial Public Class frmBRWizardForPermission
                 End If
             ElseIf Not blnIsCancelled AndAlso Not String.IsNullOrEmpty(strSelectedServeOrShareValue) AndAlso PresentNode.Tag = "UserList" Then
                 objStatusUpdater.OnProcessStatusUpdate("Loading... user and group accounts from scan profiles")
-                DataAccessLayer.DatabaseHelper.GetSavedUserAccounts(PresentNode.Text, lstAccount)
+                NtfsSecurityReports.ReportHelpers.GetSavedUserAccounts(PresentNode.Text, lstAccount)
                 AddAccountsFromProfile(dgSelusers, lstAccount)
             End If
 

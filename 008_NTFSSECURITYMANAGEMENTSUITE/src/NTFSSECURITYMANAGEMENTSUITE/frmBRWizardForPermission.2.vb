@@ -1,6 +1,6 @@
 Imports System.IO
 Imports NTFSSecurityManagementSuiteCommon
-Imports NTFSSECURITYMANAGEMENTSUITE.DataAccessLayer.DatabaseHelper
+Imports NtfsSecurityReports.ReportHelpers
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6.Support
 
 Namespace NTFSSECURITYMANAGEMENTSUITE

@@ -32,7 +32,7 @@ Partial Public Class frmBRWizardForPermission
         End If
         If Len(strSrcs) <> 0 Then
             ' The trailing comma is removed and the list is wrapped for the IN clause, for example
-            ' ("\\FS01","\\FS02") in whatever form ReportHelpers.Quotes produces. With no servers,
+            ' ("\\FS01","\\FS02") in whatever form mGlob.Quotes produces. With no servers,
             ' no query runs.
             strSrcs = "(" & Strings.Left(strSrcs, Len(strSrcs) - 1) & ")"
             ' Only 0 (Access) and 1 (SQL Server) load rows. Any other backend value leaves the

@@ -21,11 +21,11 @@ Partial Public Class frmBRWizardForPermission
             ' o'b give '\\fs1','\\o''b'. The trailing comma is cut below.
             strServerList = strServerList & "'\\" & Replace(servername, "'", "''") & "',"
         Next
-        If Not DataAccessLayer.DatabaseHelper.ISEmpty(strServerList) Then
+        If Not mGlob.ISEmpty(strServerList) Then
             strServerList = Strings.Left(strServerList, Len(strServerList) - 1)
         End If
         If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
-            If DataAccessLayer.DatabaseHelper.ISEmpty(strFilter) Then
+            If mGlob.ISEmpty(strFilter) Then
                 AccountComputersList = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in ( " & strServerList & ")"
             Else
                 ' strFilter is placed inside IN (...) as is, so it must already be a
@@ -34,7 +34,7 @@ Partial Public Class frmBRWizardForPermission
                 AccountComputersList = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in (" & strServerList & ")  And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
         ElseIf (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
-            If DataAccessLayer.DatabaseHelper.ISEmpty(strFilter) Then
+            If mGlob.ISEmpty(strFilter) Then
                 ' A "]" in the database name is doubled so the name stays inside its brackets in
                 ' the three-part table name.
                 AccountComputersList = "Select distinct [Account Name],[Account Type],[ServerName] from [" & Replace(strDBName, "]", "]]") & "].dbo.[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts] where [ServerName] in ( " & strServerList & ")"
@@ -50,7 +50,7 @@ Partial Public Class frmBRWizardForPermission
         objgrdview.DataSource = Nothing
 
         If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
-            If (DataAccessLayer.DatabaseHelper.OpenOLEDBConnection(dbConnection, strDBName)) Then
+            If (NtfsSecurityReports.ReportHelpers.OpenOLEDBConnection(dbConnection, strDBName)) Then
                 DAAccountComputersList = New OleDbDataAdapter(AccountComputersList, dbConnection)
                 dsServers = New DataSet
                 DAAccountComputersList.Fill(dsServers, "ResultTable")
@@ -58,18 +58,18 @@ Partial Public Class frmBRWizardForPermission
             End If
 
             ' Close runs whether or not the open succeeded.
-            DataAccessLayer.DatabaseHelper.CloseOLEDBConnection(dbConnection)
+            NtfsSecurityReports.ReportHelpers.CloseOLEDBConnection(dbConnection)
         ElseIf (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
             ' No database is passed here; the query text names it through the three-part table
             ' name.
-            If (DataAccessLayer.DatabaseHelper.OpenSQLConnection(sqlConn, "")) Then
+            If (NtfsSecurityReports.ReportHelpers.OpenSQLConnection(sqlConn, "")) Then
                 DASql = New SqlDataAdapter(AccountComputersList, sqlConn)
                 dsServers = New DataSet
                 DASql.Fill(dsServers, "ResultTable")
                 objgrdview.DataSource = dsServers.Tables("ResultTable")
                 DASql = Nothing
             End If
-            DataAccessLayer.DatabaseHelper.CloseSQLConnection(sqlConn, False)
+            NtfsSecurityReports.ReportHelpers.CloseSQLConnection(sqlConn, False)
         End If
     End Sub
 
@@ -80,16 +80,16 @@ Partial Public Class frmBRWizardForPermission
         AccountNameToBeCheck = Trim(ServerNameTextBox.Text)
         If (Not String.IsNullOrEmpty(AccountNameToBeCheck)) Then
             ' Empty input leaves blnStatus False, so it gets the format message.
-            blnStatus = DataAccessLayer.DatabaseHelper.IsValidAccountNameForPermissionReport(AccountNameToBeCheck)
+            blnStatus = NtfsSecurityReports.ReportHelpers.IsValidAccountNameForPermissionReport(AccountNameToBeCheck)
         End If
         If blnStatus = True Then
-            If DataAccessLayer.DatabaseHelper.ListItemPresentBR(Me.lvwAccountList, AccountNameToBeCheck) = False Then
+            If NtfsSecurityReports.ReportHelpers.ListItemPresentBR(Me.lvwAccountList, AccountNameToBeCheck) = False Then
                 ' The row stores the name lower-cased; the duplicate check above receives the
                 ' trimmed text as typed.
                 Me.lvwAccountList.Rows.Add(LCase(AccountNameToBeCheck))
                 ServerNameTextBox.Text = String.Empty
             Else
-                MessageBox.Show(DataAccessLayer.DatabaseHelper.Quotes(AccountNameToBeCheck) & " already exists in the list.", NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show(mGlob.Quotes(AccountNameToBeCheck) & " already exists in the list.", NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
         Else
             MessageBox.Show("Enter a valid account name in Domain Name\Account Name format.", NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -162,7 +162,7 @@ Partial Public Class frmBRWizardForPermission
     Private Sub OnCreateProfileClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBRClearAndCreate.Click
         Try
             ' Any exception from creating a profile is discarded and nothing is logged.
-            DataAccessLayer.DatabaseHelper.CreateAccountProfile(PermissionComboBox)
+            NtfsSecurityReports.ReportHelpers.CreateAccountProfile(PermissionComboBox)
         Catch ex As Exception
 
         End Try
@@ -187,7 +187,7 @@ Partial Public Class frmBRWizardForPermission
             ' Items whose item data is -1 are skipped.
             If ((PermissionComboBox.Items.Count > 0) AndAlso PermissionComboBox.SelectedIndex >= 0 AndAlso Not Support.GetItemData(Me.PermissionComboBox, Me.PermissionComboBox.SelectedIndex()) = -1) Then
                 strSelectedProfile = Support.GetItemString(Me.PermissionComboBox, Me.PermissionComboBox.SelectedIndex())
-                DataAccessLayer.DatabaseHelper.EditAccountProfile(strSelectedProfile)
+                NtfsSecurityReports.ReportHelpers.EditAccountProfile(strSelectedProfile)
             End If
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmBRWizardForPermission", "cmdEditAccountProf_Click")
@@ -202,7 +202,7 @@ Partial Public Class frmBRWizardForPermission
                     Dim objData As New List(Of String)
                     dctUserAccounts.TryGetValue(userName, objData)
                     ' Accounts already in the grid are skipped.
-                    If Not DataAccessLayer.DatabaseHelper.ListItemPresentBR(objListView, userName) Then
+                    If Not NtfsSecurityReports.ReportHelpers.ListItemPresentBR(objListView, userName) Then
                         If objListView.InvokeRequired Then
                             objGrid = objListView
                             ' Rows are added through Invoke when called off the UI thread; the add
@@ -253,8 +253,8 @@ Partial Public Class frmBRWizardForPermission
         Dim strServerName As String
         ' Deletes this report's existing rows first, so a save replaces the report's folder list
         ' rather than appending to it.
-        Call DataAccessLayer.DatabaseHelper.ZapSQLTable("[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "BRtblSharedFoldersList]", strDBName, "[ReportID] = " & DataAccessLayer.DatabaseHelper.Quotes(strReportId))
-        If DataAccessLayer.DatabaseHelper.OpenDBConnectionEx(rstViewPermissions, strDBName) = True Then
+        Call NtfsSecurityReports.ReportHelpers.ZapSQLTable("[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "BRtblSharedFoldersList]", strDBName, "[ReportID] = " & mGlob.Quotes(strReportId))
+        If NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(rstViewPermissions, strDBName) = True Then
             ' The 1=2 condition returns no rows; the recordset only supplies the table's columns
             ' for AddNew.
             If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(rstViewPermissions, rstSharedFolder, "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "BRtblSharedFoldersList] where 1=2") Then
@@ -278,7 +278,7 @@ Partial Public Class frmBRWizardForPermission
                     If (Err.Number = 0) Then
                         rstSharedFolder.AddNew()
                         ''if the unc name is ok, strServerName will be set
-                        If DataAccessLayer.DatabaseHelper.GetComputerNameFromUncPath(objlvw.Rows(lngCount).Cells(0).Value, strServerName) Then
+                        If mGlob.GetComputerNameFromUncPath(objlvw.Rows(lngCount).Cells(0).Value, strServerName) Then
                             ' Takes the text between the leading "\\" and the next backslash, e.g.
                             ' "\\fs1\share": InStr(3, …, "\") is 6, so Mid(…, 3, 3) gives "fs1".
                             strServerName = Mid(objlvw.Rows(lngCount).Cells(0).Value, 3, InStr(3, objlvw.Rows(lngCount).Cells(0).Value, "\") - 3)
@@ -299,10 +299,10 @@ Partial Public Class frmBRWizardForPermission
                         rstSharedFolder.Update()
                     End If
                 Next
-                DataAccessLayer.DatabaseHelper.CloseRecordsetEx(rstSharedFolder)
+                NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(rstSharedFolder)
 
             End If
-            DataAccessLayer.DatabaseHelper.CloseDBConnectionEx(rstViewPermissions)
+            NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(rstViewPermissions)
         End If
     End Sub
 
@@ -319,7 +319,7 @@ Partial Public Class frmBRWizardForPermission
         Try
             ' The tree is refilled only when domain enumeration reports success.
             If NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerateDomainsInForest() Then
-                DataAccessLayer.DatabaseHelper.FillTreeWithDomains(tvwUserListServers, False, False, "computers", False)
+                NtfsSecurityReports.ReportHelpers.FillTreeWithDomains(tvwUserListServers, False, False, "computers", False)
             End If
 
         Catch ex As Exception
@@ -333,7 +333,7 @@ Partial Public Class frmBRWizardForPermission
             connectionSettings = ""
             LoadSubFolders = False
             NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetBindingOptions(connectionSettings, LoadSubFolders, Nothing, True)
-            DataAccessLayer.DatabaseHelper.FillTreeWithDomains(tvwUserListServers, False, False, "computers", True)
+            NtfsSecurityReports.ReportHelpers.FillTreeWithDomains(tvwUserListServers, False, False, "computers", True)
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmBRWizardForPermission", "tsAdd_Click")
         End Try

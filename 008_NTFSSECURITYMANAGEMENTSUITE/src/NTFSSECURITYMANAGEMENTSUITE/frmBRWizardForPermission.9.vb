@@ -112,7 +112,7 @@ Partial Public Class frmBRWizardForPermission
                     AddSharedFolderRow(kvy, PresentNode.Text, PresentNode.Parent.Parent.Text)
                 End If
             ElseIf Not blnIsCancelled AndAlso String.IsNullOrEmpty(sNodeTag) = False AndAlso PresentNode.Tag = "ShareList" Then
-                DataAccessLayer.DatabaseHelper.GetSavedShareFolders(PresentNode.Text, savedSharePaths)
+                NtfsSecurityReports.ReportHelpers.GetSavedShareFolders(PresentNode.Text, savedSharePaths)
                 _shareDomains = savedSharePaths
                 AddSharesFromProfile(kvy, savedSharePaths)
             End If
@@ -189,7 +189,7 @@ Partial Public Class frmBRWizardForPermission
             If (Not (lstvwUsers Is Nothing)) Then
                 Err.Clear()
 
-                If (DataAccessLayer.DatabaseHelper.ListItemPresentBR(lstvwUsers, strName) = False) Then
+                If (NtfsSecurityReports.ReportHelpers.ListItemPresentBR(lstvwUsers, strName) = False) Then
                     Err.Clear()
                     folderShare = New SharedFolderInfo
                     folderShare.SharedFolderName = strName
@@ -198,7 +198,7 @@ Partial Public Class frmBRWizardForPermission
                     ' A name that yields no computer name is treated as a whole computer. For
                     ' example, a name "X" is shown as "X (All Shares)", while a UNC share path is
                     ' shown unchanged.
-                    If DataAccessLayer.DatabaseHelper.GetComputerNameFromUncPath(strName, strComputerName) = False Then
+                    If mGlob.GetComputerNameFromUncPath(strName, strComputerName) = False Then
                         strComputerName = strName
                         customStyle = " (All Shares)"
                     Else
@@ -319,7 +319,7 @@ Partial Public Class frmBRWizardForPermission
             If Not blnIsCancelled AndAlso Not String.IsNullOrEmpty(sNodeTag) AndAlso sNodeTag.StartsWith("*$^&@") Then
                 AddUserIfAbsent(kvy, PresentNode.Text, sShareName, PresentNode.Parent.Text)
             ElseIf Not blnIsCancelled AndAlso Not String.IsNullOrEmpty(sNodeTag) AndAlso PresentNode.Tag = "UserList" Then
-                DataAccessLayer.DatabaseHelper.GetSavedUserAccounts(PresentNode.Text, savedUserAccounts)
+                NtfsSecurityReports.ReportHelpers.GetSavedUserAccounts(PresentNode.Text, savedUserAccounts)
                 AddAccountsFromProfile(kvz, savedUserAccounts)
             End If
 
@@ -411,7 +411,7 @@ Partial Public Class frmBRWizardForPermission
     Private Sub AddUserIfAbsent(ByRef lstvwUsers As DataGridView, ByRef strUserName As String, ByRef strDomainName As String, path As String)
 
         Try
-            If DataAccessLayer.DatabaseHelper.ListItemPresentBR(kvz, strUserName) = False Then
+            If NtfsSecurityReports.ReportHelpers.ListItemPresentBR(kvz, strUserName) = False Then
                 Call AddRowToGrid(kvz, strUserName, strDomainName, path)
             End If
         Catch ex As Exception

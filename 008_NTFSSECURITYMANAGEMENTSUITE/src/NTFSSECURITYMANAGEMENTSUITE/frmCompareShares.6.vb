@@ -3,8 +3,8 @@ Imports VB = Microsoft.VisualBasic
 
 Imports NTFSSecurityManagementSuiteCommon
 Imports NTFSSecurityManagementSuiteCommon.ADConnectionManager
-Imports NTFSSECURITYMANAGEMENTSUITE.DataAccessLayer.DatabaseHelper
-Imports NTFSSECURITYMANAGEMENTSUITE.DataAccessLayer.ReportDataContext
+Imports NtfsSecurityReports.ReportHelpers
+Imports NtfsSecurityReports.StartupModule
 
 Namespace NTFSSECURITYMANAGEMENTSUITE
 Partial Public Class frmCompareShares

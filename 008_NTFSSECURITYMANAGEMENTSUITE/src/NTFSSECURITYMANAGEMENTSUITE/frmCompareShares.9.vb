@@ -183,7 +183,7 @@ ErrorHandler:
         ' The report number is whatever is left of REPORT_ID after "Report" is removed:
         ' "Report221" gives 221. A non-numeric remainder or a value above 32767 raises here, and
         ' this method does not catch it.
-        intID = Replace(DataAccessLayer.DatabaseHelper.REPORT_ID, "Report", "")
+        intID = Replace(NtfsSecurityReports.ReportHelpers.REPORT_ID, "Report", "")
         'only NTFS Manager is supportively expecting APS and below versions can only be updated to NTFS Manager V13.
         'To avoid Red Gaurd escaping for NTFS Auditor and NTFS Change AuditoR Enterprise version.
         'PC-968 & PC-3158
@@ -201,7 +201,7 @@ ErrorHandler:
             If Not blnIsRefresh Then
                 ' BackEndDatabase 0 uses DbName, and any other value uses SingleSQLDbName. ResName
                 ' is then cleared inside AnyShareMissingStatus for backend 0.
-                If AnyShareMissingStatus(lstServerList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = 0, DataAccessLayer.ReportDataContext.GObj_DataHandler.DbName("Enumerator"), DataAccessLayer.ReportDataContext.GObj_DataHandler.SingleSQLDbName("Enumerator")), DataAccessLayer.ReportDataContext.GObj_DataHandler.GetTableResName("Enumerator")) Then
+                If AnyShareMissingStatus(lstServerList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = 0, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) Then
                     CollectShareFolders(lstServerList, False)
                 End If
             Else
@@ -209,9 +209,9 @@ ErrorHandler:
             End If
             'Boolean to check scanning to happen at share folder level
 
-            Call LoadSharesToTreeView(lstServerList, ReferenceNode, IIf(ADConnectionManager.BackEndDatabase = 0, DataAccessLayer.ReportDataContext.GObj_DataHandler.DbName("Enumerator"), DataAccessLayer.ReportDataContext.GObj_DataHandler.SingleSQLDbName("Enumerator")), DataAccessLayer.ReportDataContext.GObj_DataHandler.GetTableResName("Enumerator"), True, ISProfile)
+            Call LoadSharesToTreeView(lstServerList, ReferenceNode, IIf(ADConnectionManager.BackEndDatabase = 0, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Enumerator"), True, ISProfile)
             'Enable OK button if shared folders are selected in treeview
-            cmdOK.Enabled = DataAccessLayer.DatabaseHelper.IsAnySharedFolderSelectedInTreeview(tvwEnterprise)
+            cmdOK.Enabled = NtfsSecurityReports.ReportHelpers.IsAnySharedFolderSelectedInTreeview(tvwEnterprise)
             Cursor.Current = Cursors.Default
         End If
 
@@ -241,8 +241,8 @@ ErrorHandler:
                 End If
                 ' Src is stored with a leading "\\", so "fs01" is matched as "\\fs01". ReportName
                 ' comes from the tab text after its first dash.
-                strQuery = "Select * from " & "[" & ADConnectionManager.GetSQLTablesName() & ResName & "tblStatus]" & "where [Src] = " & DataAccessLayer.DatabaseHelper.Quotes("\\" + strServer) & "  And [ReportName] = " & DataAccessLayer.DatabaseHelper.Quotes(strReportName)
-                If Not DataAccessLayer.DatabaseHelper.HasData(strQuery, DbName) Then
+                strQuery = "Select * from " & "[" & ADConnectionManager.GetSQLTablesName() & ResName & "tblStatus]" & "where [Src] = " & mGlob.Quotes("\\" + strServer) & "  And [ReportName] = " & mGlob.Quotes(strReportName)
+                If Not NtfsSecurityReports.ReportHelpers.HasData(strQuery, DbName) Then
                     blnMissing = True
                     ' One server with no status row is enough to trigger collection for the whole
                     ' list. An empty list returns False, so nothing is collected.
@@ -263,11 +263,11 @@ ErrorHandler:
         Try
             ' These values are set on the shared data handler before the Enumerator receives it.
             ' They also stay set for later users of the handler.
-            DataAccessLayer.ReportDataContext.GObj_DataHandler.GStr_Resource = "Comparison"
-            DataAccessLayer.ReportDataContext.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
+            NtfsSecurityReports.StartupModule.GObj_DataHandler.GStr_Resource = "Comparison"
+            NtfsSecurityReports.StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
 
             Obj = New NTFSAuditorManager.Enumerator
-            Obj.GObj_DataHandler = DataAccessLayer.ReportDataContext.GObj_DataHandler
+            Obj.GObj_DataHandler = NtfsSecurityReports.StartupModule.GObj_DataHandler
 
             If Not ServerList Is Nothing Then
                 If ServerList.Count > 0 Then
@@ -296,7 +296,7 @@ ErrorHandler:
                     End If
 
                     'Get user name and password for the selected Server
-                    CredInputs = DataAccessLayer.DatabaseHelper.GetComputerDomainNameUserNamePasswordList(source, Me.Handle.ToInt32, Domain)
+                    CredInputs = NtfsSecurityReports.ReportHelpers.GetComputerDomainNameUserNamePasswordList(source, Me.Handle.ToInt32, Domain)
                     'To get the Server Credentials
                     If Not NTFSSecurityManagementSuiteCommon.Utilities.GetNetBiosDomainName(source, CredInputs.UserName, CredInputs.Password, "", True, Nothing, "") Then
                         With frmSession
@@ -313,7 +313,7 @@ ErrorHandler:
                                 ' After the dialog closes, the credentials are read again through
                                 ' the same lookup rather than taken from the dialog, so this
                                 ' assumes frmSession stores what the user typed.
-                                _CredInputs = DataAccessLayer.DatabaseHelper.GetComputerDomainNameUserNamePasswordList(source, Me.Handle.ToInt32, Domain)
+                                _CredInputs = NtfsSecurityReports.ReportHelpers.GetComputerDomainNameUserNamePasswordList(source, Me.Handle.ToInt32, Domain)
                                 oCred.Add(_CredInputs)
                             End If
                         End With
@@ -326,9 +326,9 @@ ErrorHandler:
                 ' The Enumerator database or tables are prepared only for backend 0 or 1. Any
                 ' other value goes straight to collection.
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    DataAccessLayer.ReportDataContext.GObj_DataHandler.CheckDb("Enumerator")
+                    NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckDb("Enumerator")
                 ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                    DataAccessLayer.ReportDataContext.GObj_DataHandler.CheckSQLDBTables("Enumerator")
+                    NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
                 End If
                 'Start collecting shares that are selected
                 Obj.CollectFolderWithDictionary(oCred, IsRefreshEnumeration)
@@ -446,7 +446,7 @@ ErrorHandler:
                 ' call raises. The error is logged and the tree is left unchanged.
                 tvwProfiles.Nodes("SCAN SHARE").Nodes.Clear()
             End If
-            If DataAccessLayer.DatabaseHelper.GetSavedShareProfiles(EnumerationProfiles) Then
+            If NtfsSecurityReports.ReportHelpers.GetSavedShareProfiles(EnumerationProfiles) Then
                 If EnumerationProfiles.Count > 0 Then
                     'make a sub node named SCANS PROFILES under the root node which helps to save the profile
                     If Not tvwProfiles.Nodes.ContainsKey("SCAN SHARE") Then

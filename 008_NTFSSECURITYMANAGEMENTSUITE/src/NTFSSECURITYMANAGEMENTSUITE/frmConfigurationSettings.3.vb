@@ -75,7 +75,7 @@ Partial Public Class frmConfigurationSettings
 #End Region
 
 #Region "Add Profile"
-    Private Sub AddProfileClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddProfile.Click
+    Private Sub AddProfileClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ProfileSaveButton.Click
         Const ProcedureName As String = "AddProfile_Click"
         Dim blnStatus As Boolean
 
@@ -209,9 +209,9 @@ Partial Public Class frmConfigurationSettings
             auditorDB.CheckSQLDBTables("Filter")
             auditorDB.CheckSQLDBTables("TempScheduleInfo")
             auditorDB.CheckSQLDBTables("EvalSettings")
-            DataAccessLayer.ReportDataContext.GObj_DataHandler.CheckSQLDBTables("SavedShareProfile")
-            DataAccessLayer.ReportDataContext.GObj_DataHandler.CheckSQLDBTables("SavedUserProfile")
-            DataAccessLayer.ReportDataContext.GObj_DataHandler.CheckSQLDBTables("SavedProfiles")
+            NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckSQLDBTables("SavedShareProfile")
+            NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckSQLDBTables("SavedUserProfile")
+            NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckSQLDBTables("SavedProfiles")
 
             statusupdater.OnProcessStatusUpdate("Finishing database creation.....")
 
@@ -352,7 +352,7 @@ Partial Public Class frmConfigurationSettings
                     ' Only the first matching row is used. If the file is missing or has no
                     ' tables, the result is an empty string. A file whose tables lack "Profile
                     ' Details" throws here, is logged, and also gives an empty string.
-                    drDescription = dsProfileDetails.Tables("Profile Details").Select("[Profile Name]=" & DataAccessLayer.DatabaseHelper.Quotes(ProfileName))
+                    drDescription = dsProfileDetails.Tables("Profile Details").Select("[Profile Name]=" & mGlob.Quotes(ProfileName))
                     For Each drSingleDescription As DataRow In drDescription
                         DescriptionInProfile = drSingleDescription("Description").ToString()
                         Exit For
@@ -384,7 +384,7 @@ Partial Public Class frmConfigurationSettings
                     ' Select returns an array rather than the live row collection, so rows can be
                     ' removed inside the loop. Every row with this name is removed, including
                     ' duplicates.
-                    drDescriptionDetails = dsProfileDetail.Tables("Profile Details").Select("[Profile Name]=" & DataAccessLayer.DatabaseHelper.Quotes(ProfileName))
+                    drDescriptionDetails = dsProfileDetail.Tables("Profile Details").Select("[Profile Name]=" & mGlob.Quotes(ProfileName))
                     For Each drDescriptionDetail As DataRow In drDescriptionDetails
                         dsProfileDetail.Tables("Profile Details").Rows.Remove(drDescriptionDetail)
                         dsProfileDetail.AcceptChanges()
@@ -494,7 +494,7 @@ Partial Public Class frmConfigurationSettings
                             ' AndAlso skips the database lookup unless IsDomainConfigureChange is
                             ' True after DeleteConnectionEntry returns. _nodeKeys gains the domain
                             ' name only when both conditions hold.
-                            If IsDomainConfigureChange = True AndAlso DataAccessLayer.DatabaseHelper.CheckDomainConfiguredForAlert(StrRemoveServiceName) Then
+                            If IsDomainConfigureChange = True AndAlso NtfsSecurityReports.ReportHelpers.CheckDomainConfiguredForAlert(StrRemoveServiceName) Then
                                 _nodeKeys.Add(StrRemoveServiceName)
                             End If
                         End If
@@ -507,7 +507,7 @@ Partial Public Class frmConfigurationSettings
         End Try
     End Sub
 
-    Private Sub RefreshConnectionClick(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles RefreshConnection.Click
+    Private Sub RefreshConnectionClick(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles RemoveRuleButton.Click
 
         Try
             ADConnectionManager.LoadExistingConnection(Me.RulesGrid)
@@ -518,7 +518,7 @@ Partial Public Class frmConfigurationSettings
         End Try
     End Sub
 
-    Private Sub ConnectClick(sender As Object, e As EventArgs) Handles Connect.Click
+    Private Sub ConnectClick(sender As Object, e As EventArgs) Handles AddRuleButton.Click
         Try
 
             If Me.trvSettings.SelectedNode.Tag = CONNECTION_NODE Then
@@ -618,7 +618,7 @@ Partial Public Class frmConfigurationSettings
             ' cleared. A From address without a server falls through to the final Else, which asks
             ' for the server.
             If String.IsNullOrEmpty(strSMTPServerName) AndAlso String.IsNullOrEmpty(strFromAddress) Then
-                DataAccessLayer.DatabaseHelper.StoreConfigSettings(strSMTPServerName, strFromAddress)
+                NtfsSecurityReports.ReportHelpers.StoreConfigSettings(strSMTPServerName, strFromAddress)
                 blnStatus = True
                 Me.DialogResult = Windows.Forms.DialogResult.OK
                 Me.Close()
@@ -626,7 +626,7 @@ Partial Public Class frmConfigurationSettings
                 If Not String.IsNullOrEmpty(strFromAddress) Then
                     If IsValidMailAddress(strFromAddress) Then
 
-                        DataAccessLayer.DatabaseHelper.StoreConfigSettings(strSMTPServerName, strFromAddress)
+                        NtfsSecurityReports.ReportHelpers.StoreConfigSettings(strSMTPServerName, strFromAddress)
                         blnStatus = True
                         Me.DialogResult = Windows.Forms.DialogResult.OK
                         Me.Close()

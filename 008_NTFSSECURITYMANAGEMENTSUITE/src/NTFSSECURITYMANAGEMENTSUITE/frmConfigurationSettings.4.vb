@@ -362,7 +362,7 @@ Partial Public Class frmConfigurationSettings
         End Try
     End Sub
 
-    Private Sub RefreshForestConnections(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pm8WV.Click
+    Private Sub RefreshForestConnections(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ApplyPermissionButton.Click
         Try
             If trvSettings.SelectedNode.Tag = FOREST_NODE Then
                 ADConnectionManager.LoadExistingForestConnection(PermissionsGrid)
@@ -372,7 +372,7 @@ Partial Public Class frmConfigurationSettings
         End Try
     End Sub
 
-    Private Sub ConnectToForest(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BGXCuZ.Click
+    Private Sub ConnectToForest(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RefreshButton.Click
         Try
             If trvSettings.SelectedNode.Tag = FOREST_NODE Then
                 ADConnectionManager.ShowProcessStatus("LDAPFORESTCONNECTION", PermissionsGrid)
@@ -385,7 +385,7 @@ Partial Public Class frmConfigurationSettings
         End Try
     End Sub
 
-    Private Sub EnumerateForestDomains(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles JnHbN.Click
+    Private Sub EnumerateForestDomains(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportButton.Click
         ' Unlike the other forest handlers, this one does not check the selected node and lets
         ' exceptions propagate.
         ADConnectionManager.EnumerateDomainsInForest()
@@ -414,7 +414,7 @@ Partial Public Class frmConfigurationSettings
         End Try
     End Sub
 
-    Private Sub HandleProfileAddOrEdit(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lbb.Click
+    Private Sub HandleProfileAddOrEdit(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpButton.Click
         Dim frmDialog As frmNewUserProfile
         Dim strFilePath As String = String.Empty
         Try

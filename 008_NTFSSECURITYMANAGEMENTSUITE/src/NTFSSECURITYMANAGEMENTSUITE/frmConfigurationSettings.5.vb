@@ -96,15 +96,15 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                     ' file is missing or cannot be opened, the SQL table is left empty rather than
                     ' holding its earlier rows. The bracketed name is the tables prefix, then
                     ' "SCPRSHARE", then the source table name.
-                    DataAccessLayer.DatabaseHelper.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "SCPRSHAREtblShareSavedProfileDetails]", lMyDBName, "")
+                    NtfsSecurityReports.ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "SCPRSHAREtblShareSavedProfileDetails]", lMyDBName, "")
                     lSql = "SELECT * FROM [tblShareSavedProfileDetails]"
                     lCheckSourceAccess = CreateObject("ADODB.Connection")
-                    lCheckSourceOpen = DataAccessLayer.DatabaseHelper.OpenConnection(lCheckSourceAccess, lFSFileName)
+                    lCheckSourceOpen = NtfsSecurityReports.ReportHelpers.OpenConnection(lCheckSourceAccess, lFSFileName)
                     If lCheckSourceOpen = True Then
                         lCheckDestAccess = CreateObject("ADODB.Recordset")
                         ' The cursor is forward-only and read-only, so the loop below makes a
                         ' single pass and cannot revisit rows.
-                        lCheckDestOpen = DataAccessLayer.DatabaseHelper.OpenRecordSet(lCheckDestAccess, lSql, lCheckSourceAccess, DataAccessLayer.DatabaseHelper.CursorTypes.adOpenForwardOnly, DataAccessLayer.DatabaseHelper.LockTypes.adLockReadOnly)
+                        lCheckDestOpen = NtfsSecurityReports.ReportHelpers.OpenRecordSet(lCheckDestAccess, lSql, lCheckSourceAccess, NtfsSecurityReports.ReportHelpers.CursorTypes.adOpenForwardOnly, NtfsSecurityReports.ReportHelpers.LockTypes.adLockReadOnly)
                         If lCheckDestOpen = True Then
                             While lCheckDestAccess.EOF = False
                                 lRow = lDt.NewRow
@@ -122,9 +122,9 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                             ' "SCPRSHARE" must match the prefix used in the table name cleared
                             ' above.
                             CopyToSqlDb(lDt, "tblShareSavedProfileDetails", "SCPRSHARE")
-                            DataAccessLayer.DatabaseHelper.CloseRecordset(lCheckDestAccess, True)
+                            NtfsSecurityReports.ReportHelpers.CloseRecordset(lCheckDestAccess, True)
                         End If
-                        DataAccessLayer.DatabaseHelper.CloseConnection(lCheckSourceAccess)
+                        NtfsSecurityReports.ReportHelpers.CloseConnection(lCheckSourceAccess)
                     End If
                 End If
             Catch ex As Exception
@@ -177,13 +177,13 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                     ' This reads the same file as CopyUserSavedProfiles. The two methods differ
                     ' only in the table they read and the SQL table they replace.
                     lFSFileName = mGlob.CurrentPath("SavedUserProfile.dat", True)
-                    DataAccessLayer.DatabaseHelper.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "SCPRUSERtblUserSavedProfileDetails]", lMyDBName, "")
+                    NtfsSecurityReports.ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "SCPRUSERtblUserSavedProfileDetails]", lMyDBName, "")
                     lSql = "SELECT * FROM [tblUserSavedProfileDetails]"
                     lCheckSourceAccess = CreateObject("ADODB.Connection")
-                    lCheckSourceOpen = DataAccessLayer.DatabaseHelper.OpenConnection(lCheckSourceAccess, lFSFileName)
+                    lCheckSourceOpen = NtfsSecurityReports.ReportHelpers.OpenConnection(lCheckSourceAccess, lFSFileName)
                     If lCheckSourceOpen = True Then
                         lCheckDestAccess = CreateObject("ADODB.Recordset")
-                        lCheckDestOpen = DataAccessLayer.DatabaseHelper.OpenRecordSet(lCheckDestAccess, lSql, lCheckSourceAccess, DataAccessLayer.DatabaseHelper.CursorTypes.adOpenForwardOnly, DataAccessLayer.DatabaseHelper.LockTypes.adLockReadOnly)
+                        lCheckDestOpen = NtfsSecurityReports.ReportHelpers.OpenRecordSet(lCheckDestAccess, lSql, lCheckSourceAccess, NtfsSecurityReports.ReportHelpers.CursorTypes.adOpenForwardOnly, NtfsSecurityReports.ReportHelpers.LockTypes.adLockReadOnly)
                         If lCheckDestOpen = True Then
                             While lCheckDestAccess.EOF = False
                                 lRow = lDt.NewRow
@@ -199,9 +199,9 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                             ' "SCPRUSER" must match the prefix in the table name cleared at the
                             ' start of this method.
                             CopyToSqlDb(lDt, "tblUserSavedProfileDetails", "SCPRUSER")
-                            DataAccessLayer.DatabaseHelper.CloseRecordset(lCheckDestAccess, True)
+                            NtfsSecurityReports.ReportHelpers.CloseRecordset(lCheckDestAccess, True)
                         End If
-                        DataAccessLayer.DatabaseHelper.CloseConnection(lCheckSourceAccess)
+                        NtfsSecurityReports.ReportHelpers.CloseConnection(lCheckSourceAccess)
                     End If
                 End If
             Catch ex As Exception
@@ -260,13 +260,13 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     lMyDBName = ADConnectionManager.GetSQLDBName
                     lFSFileName = mGlob.CurrentPath("SavedUserProfile.dat", True)
-                    DataAccessLayer.DatabaseHelper.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "SCPRUSERtblUserSavedProfiles]", lMyDBName, "")
+                    NtfsSecurityReports.ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "SCPRUSERtblUserSavedProfiles]", lMyDBName, "")
                     lSql = "SELECT * FROM [tblUserSavedProfiles]"
                     lCheckSourceAccess = CreateObject("ADODB.Connection")
-                    lCheckSourceOpen = DataAccessLayer.DatabaseHelper.OpenConnection(lCheckSourceAccess, lFSFileName)
+                    lCheckSourceOpen = NtfsSecurityReports.ReportHelpers.OpenConnection(lCheckSourceAccess, lFSFileName)
                     If lCheckSourceOpen = True Then
                         lCheckDestAccess = CreateObject("ADODB.Recordset")
-                        lCheckDestOpen = DataAccessLayer.DatabaseHelper.OpenRecordSet(lCheckDestAccess, lSql, lCheckSourceAccess, DataAccessLayer.DatabaseHelper.CursorTypes.adOpenForwardOnly, DataAccessLayer.DatabaseHelper.LockTypes.adLockReadOnly)
+                        lCheckDestOpen = NtfsSecurityReports.ReportHelpers.OpenRecordSet(lCheckDestAccess, lSql, lCheckSourceAccess, NtfsSecurityReports.ReportHelpers.CursorTypes.adOpenForwardOnly, NtfsSecurityReports.ReportHelpers.LockTypes.adLockReadOnly)
                         If lCheckDestOpen = True Then
                             While lCheckDestAccess.EOF = False
                                 lRow = lDt.NewRow
@@ -282,9 +282,9 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                             ' "SCPRUSER" must match the prefix in the table name cleared at the
                             ' start of this method.
                             CopyToSqlDb(lDt, "tblUserSavedProfiles", "SCPRUSER")
-                            DataAccessLayer.DatabaseHelper.CloseRecordset(lCheckDestAccess, True)
+                            NtfsSecurityReports.ReportHelpers.CloseRecordset(lCheckDestAccess, True)
                         End If
-                        DataAccessLayer.DatabaseHelper.CloseConnection(lCheckSourceAccess)
+                        NtfsSecurityReports.ReportHelpers.CloseConnection(lCheckSourceAccess)
                     End If
                 End If
             Catch ex As Exception

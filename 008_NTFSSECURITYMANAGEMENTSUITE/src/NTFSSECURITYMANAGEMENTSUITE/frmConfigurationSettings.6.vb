@@ -1,6 +1,6 @@
 Imports NTFSSecurityManagementSuiteCommon
 Imports Pelvera.Windows.Application.UI
-Imports NTFSSECURITYMANAGEMENTSUITE.DataAccessLayer
+Imports NtfsSecurityReports
 
 Namespace NTFSSECURITYMANAGEMENTSUITE
 Partial Public Class frmConfigurationSettings
@@ -60,18 +60,18 @@ Partial Public Class frmConfigurationSettings
                 str_Path = mGlob.CurrentPath("SavedProfiles.dat", True)
 
                 'Delete the Datas in table 
-                DatabaseHelper.ZapSQLTable("[" + ADConnectionManager.GetSQLTablesName() + "SCPRCOMPtblSavedProfileDetails]", SQLDBName, "")
+                ReportHelpers.ZapSQLTable("[" + ADConnectionManager.GetSQLTablesName() + "SCPRCOMPtblSavedProfileDetails]", SQLDBName, "")
 
                 SQL_String = "SELECT * FROM [tblSavedProfileDetails]"
                 objConn = CreateObject("ADODB.Connection", "")
 
-                BoolFlg_ConOpen = DatabaseHelper.OpenConnection(objConn, str_Path)
+                BoolFlg_ConOpen = ReportHelpers.OpenConnection(objConn, str_Path)
 
                 If BoolFlg_ConOpen = True Then
                     objRs = CreateObject("ADODB.Recordset", "")
                     ' A single forward pass over the rows is all the copy needs, so a
                     ' forward-only, read-only cursor is enough.
-                    BoolFlg_RecOpen = DatabaseHelper.OpenRecordSet(objRs, SQL_String, objConn, DatabaseHelper.CursorTypes.adOpenForwardOnly, DatabaseHelper.LockTypes.adLockReadOnly)
+                    BoolFlg_RecOpen = ReportHelpers.OpenRecordSet(objRs, SQL_String, objConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
                     If BoolFlg_RecOpen = True Then
                         While Not objRs.EOF
                             drProfileDetails = dtProfileDetails.NewRow()
@@ -89,10 +89,10 @@ Partial Public Class frmConfigurationSettings
                         ' The bulk copy runs only after every row has been read into the
                         ' DataTable, so one failed row sends nothing.
                         CopyToSqlDb(dtProfileDetails, "tblSavedProfileDetails", "SCPRCOMP")
-                        DatabaseHelper.CloseRecordset(objRs, True)
+                        ReportHelpers.CloseRecordset(objRs, True)
                     End If
 
-                    DatabaseHelper.CloseConnection(objConn)
+                    ReportHelpers.CloseConnection(objConn)
                 End If
             End If
 
@@ -155,16 +155,16 @@ Partial Public Class frmConfigurationSettings
                 str_Path = mGlob.CurrentPath("SavedProfiles.dat", True)
 
                 'Delete the Datas in table 
-                DatabaseHelper.ZapSQLTable("[" + ADConnectionManager.GetSQLTablesName() + "SCPRCOMPtblSavedProfiles]", SQLDBName, "")
+                ReportHelpers.ZapSQLTable("[" + ADConnectionManager.GetSQLTablesName() + "SCPRCOMPtblSavedProfiles]", SQLDBName, "")
 
                 SQL_String = "SELECT * FROM [tblSavedProfiles]"
 
                 objConn = CreateObject("ADODB.Connection", "")
-                BoolFlg_ConOpen = DatabaseHelper.OpenConnection(objConn, str_Path)
+                BoolFlg_ConOpen = ReportHelpers.OpenConnection(objConn, str_Path)
 
                 If BoolFlg_ConOpen = True Then
                     objRs = CreateObject("ADODB.Recordset", "")
-                    BoolFlg_RecOpen = DatabaseHelper.OpenRecordSet(objRs, SQL_String, objConn, DatabaseHelper.CursorTypes.adOpenForwardOnly, DatabaseHelper.LockTypes.adLockReadOnly)
+                    BoolFlg_RecOpen = ReportHelpers.OpenRecordSet(objRs, SQL_String, objConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
                     If BoolFlg_RecOpen = True Then
                         While Not objRs.EOF
                             drProfile = dtProfile.NewRow()
@@ -175,9 +175,9 @@ Partial Public Class frmConfigurationSettings
                             objRs.MoveNext()
                         End While
                         CopyToSqlDb(dtProfile, "tblSavedProfiles", "SCPRCOMP")
-                        DatabaseHelper.CloseRecordset(objRs, True)
+                        ReportHelpers.CloseRecordset(objRs, True)
                     End If
-                    DatabaseHelper.CloseConnection(objConn)
+                    ReportHelpers.CloseConnection(objConn)
                 End If
             End If
 
@@ -212,7 +212,7 @@ Partial Public Class frmConfigurationSettings
         Dim sqlConn As SqlClient.SqlConnection = Nothing
 
         Try
-            boolFlg_Isconnected = DatabaseHelper.OpenSQLConnection(sqlConn, ADConnectionManager.GetSQLDBName())
+            boolFlg_Isconnected = ReportHelpers.OpenSQLConnection(sqlConn, ADConnectionManager.GetSQLDBName())
 
             ' A Nothing or empty table sends nothing, so a source with no rows leaves the SQL
             ' table empty after the earlier clear.
@@ -232,7 +232,7 @@ Partial Public Class frmConfigurationSettings
                 End If
             End If
 
-            DatabaseHelper.CloseSQLConnection(sqlConn, False)
+            ReportHelpers.CloseSQLConnection(sqlConn, False)
 
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "CopyToSQlDB")

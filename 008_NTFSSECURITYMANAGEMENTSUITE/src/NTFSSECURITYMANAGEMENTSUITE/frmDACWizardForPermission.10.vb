@@ -105,7 +105,7 @@ Partial Public Class frmDACWizardForPermission
 
             ElseIf Not blnIsCancelled AndAlso Not String.IsNullOrEmpty(strCurrentShare) AndAlso PresentNode.Tag = "ShareList" Then
 
-                DataAccessLayer.DatabaseHelper.GetSavedShareFolders(PresentNode.Text, lstDomainWrapper)
+                NtfsSecurityReports.ReportHelpers.GetSavedShareFolders(PresentNode.Text, lstDomainWrapper)
                 ' The field holds only the last saved list loaded. A later "ShareList" node
                 ' replaces it.
                 _profileShares = lstDomainWrapper
@@ -174,7 +174,7 @@ Partial Public Class frmDACWizardForPermission
             If Not lsv Is Nothing Then
                 Err.Clear()
                 Dim intpos As Integer
-                If Not DataAccessLayer.DatabaseHelper.ListItemPresentBR(lsv, Key) Then
+                If Not NtfsSecurityReports.ReportHelpers.ListItemPresentBR(lsv, Key) Then
                     If arrColValue Is Nothing Then
                         Err.Clear()
                         objShareFoldInfo = New SharedFolderInfo()
@@ -185,7 +185,7 @@ Partial Public Class frmDACWizardForPermission
                         ' When no computer name can be taken from Key as a UNC path, the row text
                         ' gets " (All Shares)" appended. For example, Key "FS01" is shown as "FS01
                         ' (All Shares)".
-                        If DataAccessLayer.DatabaseHelper.GetComputerNameFromUncPath(Key, strUnc) = False Then
+                        If mGlob.GetComputerNameFromUncPath(Key, strUnc) = False Then
                             strUnc = Key
                             strGroupDisplayname = " (All Shares)"
 
@@ -294,7 +294,7 @@ Partial Public Class frmDACWizardForPermission
                 AddUserToGrid(FolderGrid, PresentNode.Text, actualuser, PresentNode.Parent.Text)
             ElseIf Not blnIsCancelled AndAlso Not String.IsNullOrEmpty(strCurrentShare) AndAlso PresentNode.Tag = "UserList" Then
 
-                DataAccessLayer.DatabaseHelper.GetSavedUserAccounts(PresentNode.Text, lstDomainWrapper)
+                NtfsSecurityReports.ReportHelpers.GetSavedUserAccounts(PresentNode.Text, lstDomainWrapper)
                 AddAccountsFromProfile(UserGrid, lstDomainWrapper)
             End If
 
@@ -374,7 +374,7 @@ Partial Public Class frmDACWizardForPermission
     ''' </summary>
     Private Sub AddUserToGrid(ByRef lsv As DataGridView, ByRef Key As String, ByRef actualuser As String, ByVal Domainname As String)
         Try
-            If Not DataAccessLayer.DatabaseHelper.ListItemPresentBR(UserGrid, Key) Then
+            If Not NtfsSecurityReports.ReportHelpers.ListItemPresentBR(UserGrid, Key) Then
 
                 AddAccountRow(UserGrid, Key, actualuser, Domainname)
             End If

@@ -63,7 +63,7 @@ Partial Public Class frmDACWizardForPermission
         Dim dctUserAccounts As New Dictionary(Of String, List(Of String))
         Try
             If CmbTargetType.Items.Count > 0 AndAlso (CmbTargetType.Text.ToString <> "--Select a Profile--" And CmbTargetType.Text.ToString <> "") Then
-                DataAccessLayer.DatabaseHelper.GetSavedUserAccounts(CmbTargetType.Text, dctUserAccounts)
+                NtfsSecurityReports.ReportHelpers.GetSavedUserAccounts(CmbTargetType.Text, dctUserAccounts)
                 Call AddAccountsFromProfile(UserGrid, dctUserAccounts)
             End If
             UpdateAccountListButtons()
@@ -73,7 +73,7 @@ Partial Public Class frmDACWizardForPermission
     End Sub
 
     Private Sub OnCreateProfileClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
-        DataAccessLayer.DatabaseHelper.CreateAccountProfile(CmbTargetType)
+        NtfsSecurityReports.ReportHelpers.CreateAccountProfile(CmbTargetType)
     End Sub
 
     Private Sub OnEditProfileClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
@@ -83,7 +83,7 @@ Partial Public Class frmDACWizardForPermission
             ' Entries whose item data is -1 are not opened for editing.
             If CmbTargetType.Items.Count > 0 AndAlso CmbTargetType.SelectedIndex >= 0 AndAlso VB6.GetItemData(CmbTargetType, CmbTargetType.SelectedIndex) <> -1 Then
                 strProfileName = VB6.GetItemString(CmbTargetType, CmbTargetType.SelectedIndex)
-                DataAccessLayer.DatabaseHelper.EditAccountProfile(strProfileName)
+                NtfsSecurityReports.ReportHelpers.EditAccountProfile(strProfileName)
             End If
         Catch exp As Exception
             mGlob.WriteToLog(ERR.Number, ERR.Description, "NTFSSecurityManagementSuite-Main-frmBRWizardForPermission", "cmdEditUserProf_Click")
@@ -91,11 +91,11 @@ Partial Public Class frmDACWizardForPermission
     End Sub
 
     Private Sub ShowSavedProfileTip(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdTipForUserProf.Click
-        DataAccessLayer.DatabaseHelper.ShowTipForUserProfile(ToolTipFolder, CmbTargetType, CmbTargetType)
+        NtfsSecurityReports.ReportHelpers.ShowTipForUserProfile(ToolTipFolder, CmbTargetType, CmbTargetType)
     End Sub
 
     Private Sub ShowShareProfileTip(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdTipForScanProf.Click
-        DataAccessLayer.DatabaseHelper.ShowTipForUserProfile(ToolTipFolder, CmbInheritance, CmbInheritance)
+        NtfsSecurityReports.ReportHelpers.ShowTipForUserProfile(ToolTipFolder, CmbInheritance, CmbInheritance)
     End Sub
 
     Private Sub OnSavedShareProfileSelected(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CmbInheritance.SelectedIndexChanged
@@ -103,7 +103,7 @@ Partial Public Class frmDACWizardForPermission
         Try
             ' The placeholder entry and empty text load nothing.
             If CmbInheritance.Items.Count > 0 AndAlso CmbInheritance.Text.ToString <> "--Select a Profile--" AndAlso CmbInheritance.Text.ToString <> "" Then
-                DataAccessLayer.DatabaseHelper.GetSavedShareFolders(CmbInheritance.Text, dctUserAccounts)
+                NtfsSecurityReports.ReportHelpers.GetSavedShareFolders(CmbInheritance.Text, dctUserAccounts)
                 ' The list is kept in a field because StartProcess is given only the process name,
                 ' not the data.
                 _profileShares = dctUserAccounts
@@ -130,17 +130,17 @@ Partial Public Class frmDACWizardForPermission
                     ' A trailing backslash is dropped before validation and the duplicate check.
                     ' For example, "\\srv\share\" becomes "\\srv\share".
                     If Strings.Right(strUserName, 1) = "\" Then strUserName = Mid(strUserName, 1, Len(strUserName) - 1)
-                    If DataAccessLayer.DatabaseHelper.IsValidUNCPath(strUserName) = False Then
+                    If NtfsSecurityReports.ReportHelpers.IsValidUNCPath(strUserName) = False Then
                         MsgBox("The share/folder UNC path " + Chr(34) + strUserName + Chr(34) + " is incorrect.", MsgBoxStyle.Exclamation, GStr_MsgCap)
                     Else
                         ' Shares already listed in FolderGrid are skipped.
-                        If DataAccessLayer.DatabaseHelper.ListItemPresentBR(FolderGrid, strUserName) = False Then
+                        If NtfsSecurityReports.ReportHelpers.ListItemPresentBR(FolderGrid, strUserName) = False Then
                             ' Each domain lookup failure shows a message, resets the profile box
                             ' to its placeholder and skips to the next share.
                             If GB_FullVersion = False Then
-                                If DataAccessLayer.DatabaseHelper.GetComputerNameFromUncPath(strUserName, strServer) = True Then
-                                    If DataAccessLayer.DatabaseHelper.GetComputerDomainName(strServer, Nothing, Nothing, True, Me.Handle.ToInt32, strDomainName, strClassName, thisDomainEntry) Then
-                                        If DataAccessLayer.DatabaseHelper.ISEmpty(strDomainName) Then
+                                If mGlob.GetComputerNameFromUncPath(strUserName, strServer) = True Then
+                                    If mGlob.GetComputerDomainName(strServer, Nothing, Nothing, True, Me.Handle.ToInt32, strDomainName, strClassName, thisDomainEntry) Then
+                                        If mGlob.ISEmpty(strDomainName) Then
                                             MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, GStr_MsgCap)
                                             CmbInheritance.Text = "--Select a Profile--"
                                             Continue For
@@ -160,9 +160,9 @@ Partial Public Class frmDACWizardForPermission
                                     End If
                                 End If
                             End If
-                            If DataAccessLayer.DatabaseHelper.GetComputerNameFromUncPath(strUserName, strServer) = True Then
-                                If DataAccessLayer.DatabaseHelper.GetComputerDomainName(strServer, Nothing, Nothing, True, Me.Handle.ToInt32, strDomainName, strClassName, thisDomainEntry) Then
-                                    If DataAccessLayer.DatabaseHelper.ISEmpty(strDomainName) Then
+                            If mGlob.GetComputerNameFromUncPath(strUserName, strServer) = True Then
+                                If mGlob.GetComputerDomainName(strServer, Nothing, Nothing, True, Me.Handle.ToInt32, strDomainName, strClassName, thisDomainEntry) Then
+                                    If mGlob.ISEmpty(strDomainName) Then
                                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, GStr_MsgCap)
                                         CmbInheritance.Text = "--Select a Profile--"
                                         Continue For
@@ -198,7 +198,7 @@ Partial Public Class frmDACWizardForPermission
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
         ' Profiles are loaded before the base OnLoad raises Load, so Load handlers see a filled
         ' list.
-        Call DataAccessLayer.DatabaseHelper.LoadSavedShareProfiles(CmbInheritance)
+        Call NtfsSecurityReports.ReportHelpers.LoadSavedShareProfiles(CmbInheritance)
         MyBase.OnLoad(e)
     End Sub
 
@@ -214,7 +214,7 @@ Partial Public Class frmDACWizardForPermission
         ' Servers are fetched only on that first expansion.
         If thisNode.FirstNode.ImageKey = "torch" Then
             My.Forms.MainForm.msg.Text = "Searching servers in '" & thisNode.Text & "' domain..."
-            Call DataAccessLayer.DatabaseHelper.FillTreeWithComputersEX(tvwDomServers, thisNode, False, "unchecked", "", True)
+            Call NtfsSecurityReports.ReportHelpers.FillTreeWithComputersEX(tvwDomServers, thisNode, False, "unchecked", "", True)
             ' Pumps pending messages so the filled tree is drawn before the status text is
             ' cleared.
             System.Windows.Forms.Application.DoEvents()
@@ -292,7 +292,7 @@ Partial Public Class frmDACWizardForPermission
             _serverCount = _serverCount + IIf(SelNode.Checked, 1, -1)
 
             '*** Reset parent, grandparent, etc.
-            Call DataAccessLayer.DatabaseHelper.SetParentNode(SelNode)
+            Call NtfsSecurityReports.ReportHelpers.SetParentNode(SelNode)
             If parentpreviousState <> SelNode.Parent.Checked Then
                 UpdateVal = IIf(SelNode.Parent.Checked, 1, -1)
                 _domainCount = _domainCount + UpdateVal
@@ -302,7 +302,7 @@ Partial Public Class frmDACWizardForPermission
             _domainCount = _domainCount + IIf(SelNode.Checked, 1, -1)
             ' SetChildNodes returns a count that is signed by the new state. For example, checking
             ' a domain where it returns 5 adds 5 servers, and unchecking it removes 5.
-            UpdateVal = IIf(SelNode.Checked, 1, -1) * DataAccessLayer.DatabaseHelper.SetChildNodes(SelNode, SelNode.Checked)
+            UpdateVal = IIf(SelNode.Checked, 1, -1) * NtfsSecurityReports.ReportHelpers.SetChildNodes(SelNode, SelNode.Checked)
             _serverCount = _serverCount + UpdateVal
         End If
         ' These are saved before the clamping below, so they can hold negative values.
@@ -397,10 +397,10 @@ Partial Public Class frmDACWizardForPermission
         ' With domain selection allowed, the tree loads in "unchecked" mode and OK becomes the
         ' default button. Otherwise it loads in "computers" mode and OK is not the default.
         If _searchInfo.AllowDomainSelection = True Then
-            Call DataAccessLayer.DatabaseHelper.FillTreeWithDomainsEX(tvwDomServers, _searchInfo.LoadOnlyDomain, False, "unchecked", False)
+            Call NtfsSecurityReports.ReportHelpers.FillTreeWithDomainsEX(tvwDomServers, _searchInfo.LoadOnlyDomain, False, "unchecked", False)
             VB6.SetDefault(cmdOK, True)
         Else
-            Call DataAccessLayer.DatabaseHelper.FillTreeWithDomainsEX(tvwDomServers, _searchInfo.LoadOnlyDomain, False, "computers", False)
+            Call NtfsSecurityReports.ReportHelpers.FillTreeWithDomainsEX(tvwDomServers, _searchInfo.LoadOnlyDomain, False, "computers", False)
             VB6.SetDefault(cmdOK, False)
         End If
     End Sub

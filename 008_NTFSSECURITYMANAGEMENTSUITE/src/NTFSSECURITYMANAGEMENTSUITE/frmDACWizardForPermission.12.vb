@@ -79,7 +79,7 @@ Partial Public Class frmDACWizardForPermission
                 End If
 
             ElseIf eventArgs.ColumnIndex = 0 And (FolderGrid.Rows(eventArgs.RowIndex).Cells(0).Value = "Click here to add server or shared folder") Then
-                DataAccessLayer.DatabaseHelper.IsInputAlreadyGiven = True
+                NtfsSecurityReports.ReportHelpers.IsInputAlreadyGiven = True
                 Dim shareDialog As New frmShareSelection()
                 frmShareSelection.blnNotEnumerateShare = True
                 Dim shareDialogResult = DialogResult.None
@@ -97,7 +97,7 @@ Partial Public Class frmDACWizardForPermission
                     If shareDialog.SelectedButtonIndex = 0 Then
                         If shareDialog.SpecificSharesRadio.Checked = True Then
                             strFolderName = VB.Trim(shareDialog.DomainComboBox.Text)
-                            If DataAccessLayer.DatabaseHelper.ListItemPresentBR(FolderGrid, strFolderName) = True Then
+                            If NtfsSecurityReports.ReportHelpers.ListItemPresentBR(FolderGrid, strFolderName) = True Then
                                 MsgBox("The specified share/folder UNC path already exists in the list.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
                                 ' Leaving here also skips UpdateShareButtonStates for this click.
                                 Exit Sub
@@ -244,7 +244,7 @@ Partial Public Class frmDACWizardForPermission
 
                                 Dim SelectedUserName As String = row.Cells(0).Value
 
-                                If DataAccessLayer.DatabaseHelper.ListItemPresentBR(UserGrid, SelectedUserName) = False Then
+                                If NtfsSecurityReports.ReportHelpers.ListItemPresentBR(UserGrid, SelectedUserName) = False Then
 
                                     intRowIndex = UserGrid.Rows.Add()
                                     ' Account names are stored in lower case.
@@ -254,7 +254,7 @@ Partial Public Class frmDACWizardForPermission
                                     UserGrid.Rows(intRowIndex).Cells(2).Style.ForeColor = Color.Blue
                                     UserGrid.Rows(intRowIndex).Cells(2).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
                                 Else
-                                    MessageBox.Show(DataAccessLayer.DatabaseHelper.Quotes(SelectedUserName) & " already exists in the list.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                                    MessageBox.Show(mGlob.Quotes(SelectedUserName) & " already exists in the list.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 End If
                             Next
 
@@ -346,7 +346,7 @@ Partial Public Class frmDACWizardForPermission
 
                     If mdlgShareSelection.SelectedButtonIndex = 0 Then
                         For Each row As DataGridViewRow In mdlgShareSelection.GrdServers.Rows
-                            If DataAccessLayer.DatabaseHelper.ListItemPresentBR(ServerGrid, row.Cells(0).Value) = False Then
+                            If NtfsSecurityReports.ReportHelpers.ListItemPresentBR(ServerGrid, row.Cells(0).Value) = False Then
                                 intRowIndex = ServerGrid.Rows().Add()
                                 ServerGrid.Rows(intRowIndex).Cells(0).Value = row.Cells(0).Value
                                 ServerGrid.Rows(intRowIndex).Cells(1).Value = "Remove"
@@ -359,7 +359,7 @@ Partial Public Class frmDACWizardForPermission
                     ElseIf mdlgShareSelection.SelectedButtonIndex = 1 Then
                         If mdlgShareSelection.ServerInfo.Count > 0 Then
                             For Each host As HostShareInfo In mdlgShareSelection.ServerInfo
-                                If DataAccessLayer.DatabaseHelper.ListItemPresentBR(ServerGrid, host.HostName) = False Then
+                                If NtfsSecurityReports.ReportHelpers.ListItemPresentBR(ServerGrid, host.HostName) = False Then
                                     intRowIndex = ServerGrid.Rows().Add()
                                     ServerGrid.Rows(intRowIndex).Cells(0).Value = host.HostName
                                     ' For this source the domain goes into the row Tag and the
@@ -375,7 +375,7 @@ Partial Public Class frmDACWizardForPermission
 
                         If mdlgShareSelection.ServerInfo.Count > 0 Then
                             For Each server As HostShareInfo In mdlgShareSelection.ServerInfo
-                                If DataAccessLayer.DatabaseHelper.ListItemPresentBR(ServerGrid, server.HostName) = False Then
+                                If NtfsSecurityReports.ReportHelpers.ListItemPresentBR(ServerGrid, server.HostName) = False Then
                                     intRowIndex = ServerGrid.Rows().Add()
                                     ' Here the cell shows domain and host together and no Tag is
                                     ' set. For example, domain "CORP" and host "FS01" appear as

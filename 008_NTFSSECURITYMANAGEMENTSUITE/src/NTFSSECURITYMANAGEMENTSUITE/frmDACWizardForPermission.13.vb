@@ -41,7 +41,7 @@ Partial Public Class frmDACWizardForPermission
                 Me.objStatusUpdater.OnProcessStatusUpdate("Loading... user and group accounts from scan profiles")
                 ' Fills dtbLicensedUsersAccounts with the accounts saved for this profile before
                 ' they are added to the grid.
-                DataAccessLayer.DatabaseHelper.GetSavedUserAccounts(PresentNode.Text, dtbLicensedUsersAccounts)
+                NtfsSecurityReports.ReportHelpers.GetSavedUserAccounts(PresentNode.Text, dtbLicensedUsersAccounts)
                 AddAccountsFromProfile(UserGrid, dtbLicensedUsersAccounts)
             End If
             Dim strTempAccount As String

@@ -33,7 +33,7 @@ Partial Public Class frmDACWizardForPermission
         Me.Refresh()
 
         Cursor.Current = Cursors.WaitCursor
-        DataAccessLayer.DatabaseHelper.LockWindowUpdate(Me.Handle.ToInt32) 'Lock the window for refreshing
+        NtfsSecurityReports.ReportHelpers.LockWindowUpdate(Me.Handle.ToInt32) 'Lock the window for refreshing
 
         ' When checked, the tree selection is used. Otherwise every root node is taken.
         If optDomServers1.Checked = True Then
@@ -322,10 +322,10 @@ Partial Public Class frmDACWizardForPermission
 
         ' This is declared as Object, so its members are resolved at run time.
         Dim ObjDataHdlr As Object = New NTFSAuditorManager.Reports
-        ObjDataHdlr.GObj_DataHandler = DataAccessLayer.ReportDataContext.GObj_DataHandler
+        ObjDataHdlr.GObj_DataHandler = NtfsSecurityReports.StartupModule.GObj_DataHandler
         ' This is set before the criteria check. For ReportKey "Report4" the tab is
         ' "Reports-Report4".
-        DataAccessLayer.ReportDataContext.GObj_DataHandler.GStr_Tab = "Reports-" & _reportSelection.ReportKey
+        NtfsSecurityReports.StartupModule.GObj_DataHandler.GStr_Tab = "Reports-" & _reportSelection.ReportKey
 
 
         Dim BoolPermissions As Boolean = ObjDataHdlr.IsCriteriaRequiredToCollect(_reportSelection.ReportKey)
@@ -343,11 +343,11 @@ Partial Public Class frmDACWizardForPermission
         _reportSelection.ServerUserNameList = varServerUserName
         _reportSelection.ServerPasswordList = varServerPassword
         ' The window lock is released only here, and it must happen before Close.
-        DataAccessLayer.DatabaseHelper.LockWindowUpdate(0)
+        NtfsSecurityReports.ReportHelpers.LockWindowUpdate(0)
         Me.Close()
 
         ' This is read after Close, from the report object rather than the form.
-        DataAccessLayer.ReportDataContext.gblnSortColumn2 = ObjDataHdlr.MergeColumn2
+        NtfsSecurityReports.StartupModule.gblnSortColumn2 = ObjDataHdlr.MergeColumn2
         ObjDataHdlr = Nothing
 
         Cursor.Current = Cursors.Default

@@ -88,9 +88,9 @@ Partial Public Class frmDACWizardForPermission
 
         ' This is late-bound, so its members are resolved at run time.
         objObjectOptions = New NTFSAuditorManager.Reports
-        objObjectOptions.GObj_DataHandler = DataAccessLayer.ReportDataContext.GObj_DataHandler
+        objObjectOptions.GObj_DataHandler = NtfsSecurityReports.StartupModule.GObj_DataHandler
         ' For example, key "Report2" gives the tab "Reports-Report2".
-        DataAccessLayer.ReportDataContext.GObj_DataHandler.GStr_Tab = "Reports-" & _reportSelection.ReportKey
+        NtfsSecurityReports.StartupModule.GObj_DataHandler.GStr_Tab = "Reports-" & _reportSelection.ReportKey
         blnIsHeader = objObjectOptions.IsCriteriaRequiredToCollect(_reportSelection.ReportKey)
         _reportSelection.DomainCounter = CStr(_domainCount)
         _reportSelection.ServerCounter = CStr(_serverCount)
@@ -105,12 +105,12 @@ Partial Public Class frmDACWizardForPermission
         _reportSelection.ServerUserNameList = strServerUname
         _reportSelection.ServerPasswordList = strServerPSwd
 
-        DataAccessLayer.DatabaseHelper.LockWindowUpdate(0)
+        NtfsSecurityReports.ReportHelpers.LockWindowUpdate(0)
 
         Me.Close()
 
         ' This runs after Close, because the statements that follow Close still execute.
-        DataAccessLayer.ReportDataContext.gblnSortColumn2 = objObjectOptions.MergeColumn2
+        NtfsSecurityReports.StartupModule.gblnSortColumn2 = objObjectOptions.MergeColumn2
 
         objObjectOptions = Nothing
         Cursor.Current = Cursors.Default
@@ -271,7 +271,7 @@ Partial Public Class frmDACWizardForPermission
             _reportSelection.ServerUserNameList = strServerUname
             _reportSelection.ServerPasswordList = strServerPSwd
 
-            DataAccessLayer.DatabaseHelper.LockWindowUpdate(0)
+            NtfsSecurityReports.ReportHelpers.LockWindowUpdate(0)
 
             Me.Close()
 
@@ -289,12 +289,12 @@ Partial Public Class frmDACWizardForPermission
             _reportSelection.GroupsList = strServerParts
             _reportSelection.IsDialogCancelled = False
 
-            DataAccessLayer.DatabaseHelper.LockWindowUpdate(0)
+            NtfsSecurityReports.ReportHelpers.LockWindowUpdate(0)
 
             Me.Close()
         End If
 
-        DataAccessLayer.ReportDataContext.gblnSortColumn2 = objObjectOptions.MergeColumn2
+        NtfsSecurityReports.StartupModule.gblnSortColumn2 = objObjectOptions.MergeColumn2
 
         objObjectOptions = Nothing
         Cursor.Current = Cursors.Default

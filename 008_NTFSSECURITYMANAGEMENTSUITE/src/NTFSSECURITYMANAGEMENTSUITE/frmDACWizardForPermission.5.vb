@@ -185,7 +185,7 @@ Partial Public Class frmDACWizardForPermission
                     End If
                     ' Each node contributes its text after the first backslash, prefixed with
                     ' "\\". For example, "CORP\FS01" gives "\\FS01", which then goes through
-                    ' ReportHelpers.Quotes and gets a trailing comma.
+                    ' mGlob.Quotes and gets a trailing comma.
                     strTempShareStr = strTempShareStr & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strText) & ","
                     objnodeShare = objnodeShare.NextNode
                 Loop

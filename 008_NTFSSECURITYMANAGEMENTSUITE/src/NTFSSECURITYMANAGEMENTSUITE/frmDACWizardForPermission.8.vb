@@ -3,7 +3,7 @@ Imports Microsoft.VisualBasic.Compatibility
 Imports VB = Microsoft.VisualBasic
 Imports System.Data.SqlClient
 Imports NTFSSecurityManagementSuiteCommon
-Imports NTFSSECURITYMANAGEMENTSUITE.DataAccessLayer
+Imports NtfsSecurityReports
 Imports System.Data.OleDb
 Imports System.Management
 Imports System.Security.AccessControl
@@ -44,11 +44,11 @@ Partial Public Class frmDACWizardForPermission
             ' off below.
             strHostString += "'\\" & Replace(serverName, "'", "''") & "',"
         Next
-        If DatabaseHelper.ISEmpty(strHostString) = False Then
+        If mGlob.ISEmpty(strHostString) = False Then
             strHostString = VB.Left(strHostString, VB.Len(strHostString) - 1)
         End If
         If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-            If DatabaseHelper.ISEmpty(strFilter) Then
+            If mGlob.ISEmpty(strFilter) Then
                 strSelectData = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in ( " & strHostString & ")"
             Else
                 ' strFilter goes into the IN list unchanged, so callers must pass it already
@@ -57,7 +57,7 @@ Partial Public Class frmDACWizardForPermission
             End If
 
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
-            If DatabaseHelper.ISEmpty(strFilter) Then
+            If mGlob.ISEmpty(strFilter) Then
                 ' A "]" in the database name is doubled so the name stays inside its brackets.
                 strSelectData = "Select distinct [Account Name],[Account Type],[ServerName] from [" & Replace(strDBName, "]", "]]") & "].dbo.[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblAllAccounts] where [ServerName] in ( " & strHostString & ")"
             Else
@@ -71,26 +71,26 @@ Partial Public Class frmDACWizardForPermission
         ' showing the previous results.
         objgrdview.DataSource = Nothing
         If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-            If DatabaseHelper.OpenOLEDBConnection(objOLEDBConnection, strDBName) = True Then
+            If ReportHelpers.OpenOLEDBConnection(objOLEDBConnection, strDBName) = True Then
                 objOLEdbDataAdapter = New OleDbDataAdapter(strSelectData, objOLEDBConnection)
 
                 objDataset = New DataSet
                 objOLEdbDataAdapter.Fill(objDataset, "ResultTable")
                 objgrdview.DataSource = objDataset.Tables("ResultTable")
             End If
-            DatabaseHelper.CloseOLEDBConnection(objOLEDBConnection)
+            ReportHelpers.CloseOLEDBConnection(objOLEDBConnection)
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             ' No database name is passed to the SQL Server connection; the query reaches the right
             ' database through the [db].dbo. prefix on the table name.
-            If DatabaseHelper.OpenSQLConnection(objSQLConnection, "") = True Then
+            If ReportHelpers.OpenSQLConnection(objSQLConnection, "") = True Then
                 objSqlDataAdapter = New SqlClient.SqlDataAdapter(strSelectData, objSQLConnection)
                 objDataset = New DataSet
                 objSqlDataAdapter.Fill(objDataset, "ResultTable")
                 objgrdview.DataSource = objDataset.Tables("ResultTable")
                 objSqlDataAdapter = Nothing
             End If
-            DatabaseHelper.CloseSQLConnection(objSQLConnection, False)
+            ReportHelpers.CloseSQLConnection(objSQLConnection, False)
         End If
 
 
@@ -110,10 +110,10 @@ Partial Public Class frmDACWizardForPermission
 
         ' An empty entry leaves blnValid False, so it gets the same message as an invalid name.
         If Not String.IsNullOrEmpty(strAccount) Then
-            blnValid = DatabaseHelper.IsValidAccountNameForPermissionReport(strAccount)
+            blnValid = ReportHelpers.IsValidAccountNameForPermissionReport(strAccount)
         End If
         If blnValid = True Then
-            If DatabaseHelper.ListItemPresentBR(UserGrid, strAccount) = False Then
+            If ReportHelpers.ListItemPresentBR(UserGrid, strAccount) = False Then
                 ' The account is stored in lower case.
                 UserGrid.Rows.Add(LCase(strAccount))
 
@@ -121,7 +121,7 @@ Partial Public Class frmDACWizardForPermission
 
             Else
 
-                MessageBox.Show(DatabaseHelper.Quotes(strAccount) & " already exists in the list.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                MessageBox.Show(mGlob.Quotes(strAccount) & " already exists in the list.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
             End If
         Else
 
@@ -190,7 +190,7 @@ Partial Public Class frmDACWizardForPermission
     Private Sub CreateProfileClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCreateProfile.Click
         Try
 
-            DatabaseHelper.CreateAccountProfile(CmbAccountType)
+            ReportHelpers.CreateAccountProfile(CmbAccountType)
 
 
         Catch ex As Exception
@@ -222,7 +222,7 @@ Partial Public Class frmDACWizardForPermission
                 ' Items whose item data is -1 are not passed on for editing.
                 If VB6.GetItemData(CmbAccountType, CmbAccountType.SelectedIndex) <> -1 Then
                     strSelectedProfile = VB6.GetItemString(CmbAccountType, CmbAccountType.SelectedIndex)
-                    DatabaseHelper.EditAccountProfile(strSelectedProfile)
+                    ReportHelpers.EditAccountProfile(strSelectedProfile)
 
 
 
@@ -246,7 +246,7 @@ Partial Public Class frmDACWizardForPermission
                     dctUserAccounts.TryGetValue(users, lstUserAccounts)
 
                     ' Accounts that are already in the grid are skipped.
-                    If DatabaseHelper.ListItemPresentBR(objListView, users) = False Then
+                    If ReportHelpers.ListItemPresentBR(objListView, users) = False Then
                         ' When called off the UI thread, the rows are added through Invoke on the
                         ' grid's own thread.
                         If objListView.InvokeRequired Then
@@ -312,8 +312,8 @@ Partial Public Class frmDACWizardForPermission
         Dim strComputerName As String
         ' Every row already saved under this ReportID is deleted first, so saving again replaces
         ' the report's folder list instead of adding to it.
-        DatabaseHelper.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "BRtblSharedFoldersList]", strSQLDatabaseName, "[ReportID] = " & DatabaseHelper.Quotes(ReportId))
-        If DatabaseHelper.OpenDBConnectionEx(cnUserProfiles, strSQLDatabaseName) Then
+        ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "BRtblSharedFoldersList]", strSQLDatabaseName, "[ReportID] = " & mGlob.Quotes(ReportId))
+        If ReportHelpers.OpenDBConnectionEx(cnUserProfiles, strSQLDatabaseName) Then
             ' The "1=2" condition returns no rows; the recordset is opened only to get the table's
             ' columns so AddNew can insert into it.
             If mGlob.OpenRecordsetEx(cnUserProfiles, rsSharedfolderList, "Select * from [" & ADConnectionManager.GetSQLTablesName & "BRtblSharedFoldersList] where 1=2") = True Then
@@ -345,7 +345,7 @@ Partial Public Class frmDACWizardForPermission
 
                         rsSharedfolderList.AddNew()
                         blnIsEnumerateShare = False
-                        If DatabaseHelper.GetComputerNameFromUncPath(objTreeview.Rows(cnt).Cells(0).Value, strComputerName) Then
+                        If mGlob.GetComputerNameFromUncPath(objTreeview.Rows(cnt).Cells(0).Value, strComputerName) Then
                             ' The computer name runs from the third character up to the next
                             ' backslash, so "\\FS1\Data" gives "FS1".
                             strComputerName = VB.Mid(objTreeview.Rows(cnt).Cells(0).Value, 3, VB.InStr(3, objTreeview.Rows(cnt).Cells(0).Value, "\") - 3)
@@ -373,10 +373,10 @@ Partial Public Class frmDACWizardForPermission
 
                     End If
                 Next
-                DatabaseHelper.CloseRecordsetEx(rsSharedfolderList)
+                ReportHelpers.CloseRecordsetEx(rsSharedfolderList)
             End If
 
-            DatabaseHelper.CloseDBConnectionEx(cnUserProfiles)
+            ReportHelpers.CloseDBConnectionEx(cnUserProfiles)
         End If
 
     End Sub
@@ -394,7 +394,7 @@ Partial Public Class frmDACWizardForPermission
 
         Try
             If ADConnectionManager.EnumerateDomainsInForest() Then
-                DatabaseHelper.FillTreeWithDomains(tvwUserListServers, False, False, "computers", False)
+                ReportHelpers.FillTreeWithDomains(tvwUserListServers, False, False, "computers", False)
             End If
 
         Catch ex As Exception
@@ -408,7 +408,7 @@ Partial Public Class frmDACWizardForPermission
             Dim strServerName As String = ""
             Dim blnIncludeSubFolders As Boolean = False
             ADConnectionManager.GetBindingOptions(strServerName, blnIncludeSubFolders, Nothing, True)
-            DatabaseHelper.FillTreeWithDomains(tvwUserListServers, False, False, "computers", True)
+            ReportHelpers.FillTreeWithDomains(tvwUserListServers, False, False, "computers", True)
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmBRWizardForPermission", "tsAdd_Click")
         End Try

@@ -61,7 +61,7 @@ Partial Public Class frmManageSharePermissionWizard
     Private Sub ShowFolderStep(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         cmdBack.Enabled = False : cmdNext.Enabled = True
         pnlFolders.Visible = True
-        DataAccessLayer.ReportDataContext.GObj_DataHandler.CheckDb("SharePermissionManager")
+        NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckDb("SharePermissionManager")
         pnlAccountsSelection.Visible = False : pnlAccessType.Visible = False : _revokeButton.Visible = False
         ' This rebuilds the folder grid so that its first row is the Share_folder entry, styled as
         ' a link.

@@ -228,7 +228,7 @@ Partial Public Class frmManageSharePermissionWizard
                 ' Only the cell holding the Share_folder text opens the picker. The hover and
                 ' selection handlers match the same text, so all three follow the constant.
                 If e.ColumnIndex = 0 And _shareFoldersGrid.Rows(e.RowIndex).Cells(0).Value = Share_folder Then
-                    DataAccessLayer.DatabaseHelper.IsInputAlreadyGiven = True
+                    NtfsSecurityReports.ReportHelpers.IsInputAlreadyGiven = True
                     Dim result As DialogResult
                     Dim objshartvw As New frmShareSelection
                     objshartvw.FileServerNotRequire = True
@@ -373,7 +373,7 @@ Partial Public Class frmManageSharePermissionWizard
                                     Else
                                         ' One message is shown for each duplicate account in the
                                         ' picked set.
-                                        MessageBox.Show(DataAccessLayer.DatabaseHelper.Quotes(sAccount) & " already exists in the list.", GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                                        MessageBox.Show(mGlob.Quotes(sAccount) & " already exists in the list.", GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
                                     End If
                                 Next
                                 _selectedFoldersGrid.ClearSelection()

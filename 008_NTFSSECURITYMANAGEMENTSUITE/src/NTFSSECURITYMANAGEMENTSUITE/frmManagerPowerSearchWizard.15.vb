@@ -99,22 +99,22 @@ Partial Public Class frmManagerPowerSearchWizard
         If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' The ServerName column is matched with a leading double backslash, so server FS01
             ' matches only rows stored as \\FS01.
-            strSql = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & DataAccessLayer.DatabaseHelper.Quotes("\\" & ServerName)
+            strSql = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & mGlob.Quotes("\\" & ServerName)
         ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ' A closing bracket in the database name is doubled so the name stays inside one
             ' bracketed identifier, e.g. a]b becomes [a]]b]. The query names the table by
             ' database, so strDBName picks the database on the server.
-            strSql = "Select [Account Name],[Account Type],[ServerName] from [" & Replace(strDBName, "]", "]]") & "].dbo.[EnumerationtblAllAccounts] where [ServerName]= " & DataAccessLayer.DatabaseHelper.Quotes("\\" & ServerName)
+            strSql = "Select [Account Name],[Account Type],[ServerName] from [" & Replace(strDBName, "]", "]]") & "].dbo.[EnumerationtblAllAccounts] where [ServerName]= " & mGlob.Quotes("\\" & ServerName)
         End If
         ' If the back end is neither Access nor SQL Server, strSql stays empty and neither branch
         ' runs, so nothing is loaded.
         If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConnection = CreateObject("ADODB.Connection")
             objRecordSet = CreateObject("ADODB.Recordset")
-            If DataAccessLayer.DatabaseHelper.OpenConnection(objConnection, strDBName) Then
+            If NtfsSecurityReports.ReportHelpers.OpenConnection(objConnection, strDBName) Then
                 ' The forward-only cursor reads each record once, in order, which is all the loop
                 ' needs.
-                If DataAccessLayer.DatabaseHelper.OpenRecordSet(objRecordSet, strSql, objConnection, DataAccessLayer.DatabaseHelper.CursorTypes.adOpenForwardOnly, DataAccessLayer.DatabaseHelper.LockTypes.adLockBatchOptimistic) Then
+                If NtfsSecurityReports.ReportHelpers.OpenRecordSet(objRecordSet, strSql, objConnection, NtfsSecurityReports.ReportHelpers.CursorTypes.adOpenForwardOnly, NtfsSecurityReports.ReportHelpers.LockTypes.adLockBatchOptimistic) Then
                     Do While Not objRecordSet.EOF
 
                         '
@@ -126,7 +126,7 @@ Partial Public Class frmManagerPowerSearchWizard
                         ' Rows whose account name ListItemPresentBR reports as already present are
                         ' skipped. Loading several servers in turn therefore keeps one row per
                         ' name.
-                        If Not DataAccessLayer.DatabaseHelper.ListItemPresentBR(SummaryGrid, objRecordSet("Account Name").value.ToString()) Then
+                        If Not NtfsSecurityReports.ReportHelpers.ListItemPresentBR(SummaryGrid, objRecordSet("Account Name").value.ToString()) Then
                             AddAccountRow(SummaryGrid, objRecordSet("Account Name").value.ToString(), objRecordSet("Account Type").value.ToString(), objRecordSet("ServerName").value.ToString())
                             ' AddAccountRow clears the selection on every add, so once the loop
                             ' ends only the most recently added row is selected.
@@ -138,10 +138,10 @@ Partial Public Class frmManagerPowerSearchWizard
             End If
             ' On Access the connection is closed even when the recordset did not open. The SQL
             ' Server branch closes only a connection that opened.
-            DataAccessLayer.DatabaseHelper.CloseConnection(objConnection)
+            NtfsSecurityReports.ReportHelpers.CloseConnection(objConnection)
         ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
-            If DataAccessLayer.DatabaseHelper.OpenDBConnectionEx(objConnection, strDBName) Then
+            If NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(objConnection, strDBName) Then
                 If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(objConnection, objRecordSet, strSql) Then
                     Do While Not objRecordSet.EOF
 
@@ -151,14 +151,14 @@ Partial Public Class frmManagerPowerSearchWizard
                         If _cancelRequested Then
                             Exit Do
                         End If
-                        If Not DataAccessLayer.DatabaseHelper.ListItemPresentBR(SummaryGrid, objRecordSet("Account Name").value.ToString()) Then
+                        If Not NtfsSecurityReports.ReportHelpers.ListItemPresentBR(SummaryGrid, objRecordSet("Account Name").value.ToString()) Then
                             AddAccountRow(SummaryGrid, objRecordSet("Account Name").value.ToString(), objRecordSet("Account Type").value.ToString(), objRecordSet("ServerName").value.ToString())
                             SummaryGrid.Rows(SummaryGrid.Rows.Count - 1).Selected = True
                         End If
                         objRecordSet.MoveNext()
                     Loop
                 End If
-                DataAccessLayer.DatabaseHelper.CloseDBConnectionEx(objConnection)
+                NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(objConnection)
             End If
         End If
 
@@ -176,15 +176,15 @@ Partial Public Class frmManagerPowerSearchWizard
         objConnection = Nothing
         objRecordSet = Nothing
         If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-            strSql = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & DataAccessLayer.DatabaseHelper.Quotes("\\" & strServerName)
+            strSql = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & mGlob.Quotes("\\" & strServerName)
         ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
-            strSql = "Select [Account Name],[Account Type],[ServerName] from [" & Replace(strDBName, "]", "]]") & "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = " & DataAccessLayer.DatabaseHelper.Quotes("\\" & strServerName)
+            strSql = "Select [Account Name],[Account Type],[ServerName] from [" & Replace(strDBName, "]", "]]") & "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = " & mGlob.Quotes("\\" & strServerName)
         End If
         If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConnection = CreateObject("ADODB.Connection")
             objRecordSet = CreateObject("ADODB.Recordset")
-            If DataAccessLayer.DatabaseHelper.OpenConnection(objConnection, strDBName) Then
-                If DataAccessLayer.DatabaseHelper.OpenRecordSet(objRecordSet, strSql, objConnection, DataAccessLayer.DatabaseHelper.CursorTypes.adOpenForwardOnly, DataAccessLayer.DatabaseHelper.LockTypes.adLockBatchOptimistic) Then
+            If NtfsSecurityReports.ReportHelpers.OpenConnection(objConnection, strDBName) Then
+                If NtfsSecurityReports.ReportHelpers.OpenRecordSet(objRecordSet, strSql, objConnection, NtfsSecurityReports.ReportHelpers.CursorTypes.adOpenForwardOnly, NtfsSecurityReports.ReportHelpers.LockTypes.adLockBatchOptimistic) Then
                     Do While Not objRecordSet.EOF
 
                         '
@@ -193,7 +193,7 @@ Partial Public Class frmManagerPowerSearchWizard
                         If _cancelRequested Then
                             Exit Do
                         End If
-                        If Not DataAccessLayer.DatabaseHelper.ListItemPresentBR(SummaryGrid, objRecordSet("Account Name").value.ToString()) Then
+                        If Not NtfsSecurityReports.ReportHelpers.ListItemPresentBR(SummaryGrid, objRecordSet("Account Name").value.ToString()) Then
                             AddAccountRow(SummaryGrid, objRecordSet("Account Name").value.ToString(), objRecordSet("Account Type").value.ToString(), objRecordSet("ServerName").value.ToString())
                             SummaryGrid.Rows(SummaryGrid.Rows.Count - 1).Selected = True
                         End If
@@ -201,10 +201,10 @@ Partial Public Class frmManagerPowerSearchWizard
                     Loop
                 End If
             End If
-            DataAccessLayer.DatabaseHelper.CloseConnection(objConnection)
+            NtfsSecurityReports.ReportHelpers.CloseConnection(objConnection)
         ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
-            If DataAccessLayer.DatabaseHelper.OpenDBConnectionEx(objConnection, strDBName) Then
+            If NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(objConnection, strDBName) Then
                 If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(objConnection, objRecordSet, strSql) Then
                     Do While Not objRecordSet.EOF
 
@@ -214,14 +214,14 @@ Partial Public Class frmManagerPowerSearchWizard
                         If _cancelRequested Then
                             Exit Do
                         End If
-                        If Not DataAccessLayer.DatabaseHelper.ListItemPresentBR(SummaryGrid, objRecordSet("Account Name").value.ToString()) Then
+                        If Not NtfsSecurityReports.ReportHelpers.ListItemPresentBR(SummaryGrid, objRecordSet("Account Name").value.ToString()) Then
                             AddAccountRow(SummaryGrid, objRecordSet("Account Name").value.ToString(), objRecordSet("Account Type").value.ToString(), objRecordSet("ServerName").value.ToString())
                             SummaryGrid.Rows(SummaryGrid.Rows.Count - 1).Selected = True
                         End If
                         objRecordSet.MoveNext()
                     Loop
                 End If
-                DataAccessLayer.DatabaseHelper.CloseDBConnectionEx(objConnection)
+                NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(objConnection)
             End If
         End If
     End Sub
@@ -281,7 +281,7 @@ Partial Public Class frmManagerPowerSearchWizard
             Dim SubItmFItem As ListViewItem.ListViewSubItem
             For Each itmFItem In lvwFromAccounts.Items
 
-                If DataAccessLayer.DatabaseHelper.ListItemPresent(lvwToAccounts, itmFItem.Text) = False Then
+                If NtfsSecurityReports.ReportHelpers.ListItemPresent(lvwToAccounts, itmFItem.Text) = False Then
 
                     lviSearchItem = lvwToAccounts.Items.Add(itmFItem.Text, itmFItem.Text, "")
                     ' An item just added has only its text subitem, so the Else branch runs for
@@ -348,12 +348,12 @@ Partial Public Class frmManagerPowerSearchWizard
             bolValidAccount = NTFSSecurityManagementSuiteCommon.mGlob.IsValidAccountName(strAccountName)
         End If
         If bolValidAccount = True Then
-            If DataAccessLayer.DatabaseHelper.ListItemPresentBR(SummaryGrid, strAccountName) = False Then
+            If NtfsSecurityReports.ReportHelpers.ListItemPresentBR(SummaryGrid, strAccountName) = False Then
                 'Add Account Name to the list
                 SummaryGrid.Rows.Add(LCase(strAccountName))
                 AccountSearchTextBox.Text = String.Empty
             Else
-                MessageBox.Show(DataAccessLayer.DatabaseHelper.Quotes(strAccountName) & " already exists in the list.", NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show(mGlob.Quotes(strAccountName) & " already exists in the list.", NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
         Else
             MessageBox.Show("Enter a valid account name in Domain Name\Account Name format.", NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -370,7 +370,7 @@ Partial Public Class frmManagerPowerSearchWizard
     End Sub
 
     Private Sub CreateAccountProfileClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
-        DataAccessLayer.DatabaseHelper.CreateAccountProfile(DomainComboBox)
+        NtfsSecurityReports.ReportHelpers.CreateAccountProfile(DomainComboBox)
     End Sub
 
     Private Sub EditUserProfileClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
@@ -383,7 +383,7 @@ Partial Public Class frmManagerPowerSearchWizard
                     ' Entries whose item data is -1 are skipped and not opened for editing.
                     If Compatibility.VB6.Support.GetItemData(DomainComboBox, DomainComboBox.SelectedIndex) <> -1 Then
                         strProfileName = Compatibility.VB6.Support.GetItemString(DomainComboBox, DomainComboBox.SelectedIndex)
-                        DataAccessLayer.DatabaseHelper.EditAccountProfile(strProfileName)
+                        NtfsSecurityReports.ReportHelpers.EditAccountProfile(strProfileName)
                     End If
                 End If
             End If

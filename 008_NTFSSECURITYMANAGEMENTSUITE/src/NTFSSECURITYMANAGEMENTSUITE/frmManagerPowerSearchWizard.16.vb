@@ -261,7 +261,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                         AddSharedFolderToGrid(ResultsGrid, PresentNode.Text, PresentNode.Parent.Parent.Text)
                     End If
                 ElseIf Not blnIsCancelled AndAlso Not String.IsNullOrEmpty(strSharename) AndAlso PresentNode.Tag = "ShareList" Then
-                    DataAccessLayer.DatabaseHelper.GetSavedShareFolders(PresentNode.Text, savedsharefolder)
+                    NtfsSecurityReports.ReportHelpers.GetSavedShareFolders(PresentNode.Text, savedsharefolder)
                     _shareDomains = savedsharefolder
                     AddSharesFromProfile(ResultsGrid, savedsharefolder)
                 End If

@@ -137,7 +137,7 @@ Partial Public Class frmManagerPowerSearchWizard
                 Err.Clear()
                 ' Rows whose path is already in the grid are skipped, so calling this repeatedly
                 ' for the same share adds it only once.
-                Dim ListItemPresent As Boolean = DataAccessLayer.DatabaseHelper.ListItemPresentBR(lvFolder, strPath)
+                Dim ListItemPresent As Boolean = NtfsSecurityReports.ReportHelpers.ListItemPresentBR(lvFolder, strPath)
 
                 'Added extra condition verification
                 If Not ListItemPresent AndAlso objDriveInfo Is Nothing Then
@@ -265,7 +265,7 @@ Partial Public Class frmManagerPowerSearchWizard
     ''' <param name="ImageID">The image ID.</param>
     Private Sub AddFolderRowIfAbsent(ByRef lvUsers As ListView, ByRef strPath As String, ByVal ImageID As String)
         Try
-            If Not DataAccessLayer.DatabaseHelper.ListItemPresentBR(SummaryGrid, strPath) Then
+            If Not NtfsSecurityReports.ReportHelpers.ListItemPresentBR(SummaryGrid, strPath) Then
                 ' The path is used as both the account name and the qualifier, with no parent
                 ' name.
                 AddAccountRow(SummaryGrid, strPath, strPath, "")
@@ -461,7 +461,7 @@ Partial Public Class frmManagerPowerSearchWizard
                 AddCollectedUsersToGrid(ResultsGrid, PresentNode.Text, tempPath, PresentNode.Parent.Parent.Text)
 
             ElseIf Not blnIsCancelled AndAlso (Not String.IsNullOrEmpty(strPath)) AndAlso PresentNode.Tag = "UserList" Then
-                Call DataAccessLayer.DatabaseHelper.GetSavedUserAccounts(PresentNode.Text, dicUserDetails)
+                Call NtfsSecurityReports.ReportHelpers.GetSavedUserAccounts(PresentNode.Text, dicUserDetails)
                 AddAccountsFromProfile(SummaryGrid, dicUserDetails)
             End If
 
@@ -509,7 +509,7 @@ Partial Public Class frmManagerPowerSearchWizard
         Try
             ' Duplicates are detected by the display name (strPath), not by the stripped tag value
             ' in strqualifier.
-            If Not DataAccessLayer.DatabaseHelper.ListItemPresentBR(SummaryGrid, strPath) Then
+            If Not NtfsSecurityReports.ReportHelpers.ListItemPresentBR(SummaryGrid, strPath) Then
                 AddAccountRow(SummaryGrid, strPath, strqualifier, strParentNode)
             End If
         Catch ex As Exception
@@ -569,11 +569,11 @@ Partial Public Class frmManagerPowerSearchWizard
     ''' <param name="sender">The source of the event.</param>
     ''' <param name="e">The <see cref="EventArgs"/> instance containing the event data.</param>
     Private Sub ShowSourceProfileTip(sender As Object, e As EventArgs) Handles SldLTopt.Click
-        DataAccessLayer.DatabaseHelper.ShowTipForUserProfile(ToolTipNotes, DomainComboBox, DomainComboBox)
+        NtfsSecurityReports.ReportHelpers.ShowTipForUserProfile(ToolTipNotes, DomainComboBox, DomainComboBox)
     End Sub
 
     Private Sub ShowTargetProfileTip(sender As Object, e As EventArgs) Handles SldPoption.Click
-        DataAccessLayer.DatabaseHelper.ShowTipForUserProfile(ToolTipNotes, DomainComboBox, ReportTypeComboBox)
+        NtfsSecurityReports.ReportHelpers.ShowTipForUserProfile(ToolTipNotes, DomainComboBox, ReportTypeComboBox)
     End Sub
 
     ''' <summary>
@@ -587,7 +587,7 @@ Partial Public Class frmManagerPowerSearchWizard
     Protected Overrides Sub OnLoad(e As EventArgs)
         ' Profiles are loaded before MyBase.OnLoad raises the Load event, so Load handlers already
         ' see a filled ReportTypeComboBox.
-        DataAccessLayer.DatabaseHelper.LoadSavedShareProfiles(ReportTypeComboBox)
+        NtfsSecurityReports.ReportHelpers.LoadSavedShareProfiles(ReportTypeComboBox)
         MyBase.OnLoad(e)
     End Sub
 

@@ -4,7 +4,7 @@ Imports System.Runtime.InteropServices
 Imports NTFSSecurityManagementSuiteCommon
 Imports System.Collections.Generic
 Imports Pelvera.Windows.Application.UI
-Imports NTFSSECURITYMANAGEMENTSUITE.DataAccessLayer
+Imports NtfsSecurityReports
 Namespace NTFSSECURITYMANAGEMENTSUITE
 Partial Public Class frmManagerPowerSearchWizard
     Inherits System.Windows.Forms.Form
@@ -23,7 +23,7 @@ Partial Public Class frmManagerPowerSearchWizard
                 If Me.ReportTypeComboBox.Text.ToString <> "--Select a Profile--" AndAlso Me.ReportTypeComboBox.Text.ToString <> "" Then
                     ' GetSavedShareFolders fills objListView by reference; the filled list then
                     ' replaces _shareDomains.
-                    DatabaseHelper.GetSavedShareFolders(Me.ReportTypeComboBox.Text, objListView)
+                    ReportHelpers.GetSavedShareFolders(Me.ReportTypeComboBox.Text, objListView)
                     Me._shareDomains = objListView
                     objStatusUpdater.StartProcess(Nothing, "AddProfileShares", Nothing)
 
@@ -67,7 +67,7 @@ Partial Public Class frmManagerPowerSearchWizard
                     If Strings.Right(strUserAccount, 1) = "\" Then
                         strUserAccount = Mid(strUserAccount, 1, Len(strUserAccount) - 1)
                     End If
-                    If DatabaseHelper.IsValidUNCPath(strUserAccount) = False Then
+                    If ReportHelpers.IsValidUNCPath(strUserAccount) = False Then
                         MsgBox("The share/folder UNC path is incorrect.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
                         ' The placeholder text is the value OnSavedProfileChanged treats as no
                         ' profile selected.
@@ -78,23 +78,23 @@ Partial Public Class frmManagerPowerSearchWizard
                     End If
                     ' Shares already in the grid are skipped without a message, so reloading a
                     ' profile does not duplicate rows.
-                    If DatabaseHelper.ListItemPresentBR(objListView, strUserAccount) Then
+                    If ReportHelpers.ListItemPresentBR(objListView, strUserAccount) Then
                     Else
                         Dim htDomain As String = String.Empty
                         Dim strHostName As String = String.Empty
                         If mGlob.GB_FullVersion = False Then
-                            If DatabaseHelper.GetComputerNameFromUncPath(strUserAccount, strComputerName) Then
+                            If mGlob.GetComputerNameFromUncPath(strUserAccount, strComputerName) Then
                                 ' arrDCName holds computers whose domain lookup failed. Later
                                 ' shares on the same computer skip the lookup and are never added,
                                 ' so the connection error is shown once per computer rather than
                                 ' once per share.
                                 If arrDCName.Contains(strComputerName) = False Then
-                                    If DatabaseHelper.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, htDomain, strHostName, objTempAdsiInfo) = True Then
+                                    If mGlob.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, htDomain, strHostName, objTempAdsiInfo) = True Then
                                         ' A lookup that succeeds but returns an empty domain skips
                                         ' this share without recording the computer. Each further
                                         ' share on that computer repeats the lookup and the
                                         ' message.
-                                        If DatabaseHelper.ISEmpty(htDomain) = True Then
+                                        If mGlob.ISEmpty(htDomain) = True Then
                                             MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
                                             Me.ReportTypeComboBox.Text = "--Select a Profile--"
                                             Continue For
@@ -121,10 +121,10 @@ Partial Public Class frmManagerPowerSearchWizard
                             End If
                         End If
 NEXTDomain:
-                        If DatabaseHelper.GetComputerNameFromUncPath(strUserAccount, strComputerName) Then
+                        If mGlob.GetComputerNameFromUncPath(strUserAccount, strComputerName) Then
                             If arrDCName.Contains(strComputerName) = False Then
-                                If DatabaseHelper.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, htDomain, strHostName, objTempAdsiInfo) = True Then
-                                    If DatabaseHelper.ISEmpty(htDomain) = True Then
+                                If mGlob.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, htDomain, strHostName, objTempAdsiInfo) = True Then
+                                    If mGlob.ISEmpty(htDomain) = True Then
                                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
                                         Me.ReportTypeComboBox.Text = "--Select a Profile--"
                                         Continue For
@@ -195,16 +195,16 @@ NEXTTSHARE:
             ' PermissionManagertblPowerSearchFolderSearchoption.
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConnection = CreateObject("ADODB.Connection", "")
-                blnConnection = DatabaseHelper.OpenConnection(objConnection, ReportDataContext.Gobj_Manager_DataHandler.DbName("Manager Power Search"))
+                blnConnection = ReportHelpers.OpenConnection(objConnection, StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"))
             Else
-                blnConnection = DatabaseHelper.OpenDBConnectionEx(objConnection, ReportDataContext.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"))
+                blnConnection = ReportHelpers.OpenDBConnectionEx(objConnection, StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"))
             End If
             If blnConnection = True Then
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRecordset = CreateObject("ADODB.Recordset", "")
-                    blnRecordset = DatabaseHelper.OpenRecordSet(objRecordset, "Select * from [tblPowerSearchFolderSearchoption] where [TaskName]=" & DatabaseHelper.Quotes(strTaskName), objConnection, DatabaseHelper.CursorTypes.adOpenForwardOnly, DatabaseHelper.LockTypes.adLockOptimistic)
+                    blnRecordset = ReportHelpers.OpenRecordSet(objRecordset, "Select * from [tblPowerSearchFolderSearchoption] where [TaskName]=" & mGlob.Quotes(strTaskName), objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 Else
-                    blnRecordset = mGlob.OpenRecordsetEx(objConnection, objRecordset, "Select * from [PermissionManagertblPowerSearchFolderSearchoption] where [TaskName]=" & DatabaseHelper.Quotes(strTaskName))
+                    blnRecordset = mGlob.OpenRecordsetEx(objConnection, objRecordset, "Select * from [PermissionManagertblPowerSearchFolderSearchoption] where [TaskName]=" & mGlob.Quotes(strTaskName))
                 End If
                 If blnRecordset = True Then
                     If Err.Number = 0 Then
@@ -234,15 +234,15 @@ NEXTTSHARE:
                     ' The recordset is closed only when it opened, and the connection only when it
                     ' connected. Each uses the close call that matches its back end.
                     If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-                        DatabaseHelper.CloseRecordset(objRecordset, True)
+                        ReportHelpers.CloseRecordset(objRecordset, True)
                     Else
-                        DatabaseHelper.CloseRecordsetEx(objRecordset)
+                        ReportHelpers.CloseRecordsetEx(objRecordset)
                     End If
                 End If
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-                    DatabaseHelper.CloseConnection(objConnection)
+                    ReportHelpers.CloseConnection(objConnection)
                 Else
-                    DatabaseHelper.CloseDBConnectionEx(objConnection)
+                    ReportHelpers.CloseDBConnectionEx(objConnection)
                 End If
             End If
         Catch ex As Exception
@@ -370,7 +370,7 @@ NEXTTSHARE:
                         End If
                     End If
                 ElseIf e.ColumnIndex = 0 And ResultsGrid.Rows(e.RowIndex).Cells(0).Value = "Click here to add shared folder" Then
-                    DatabaseHelper.IsInputAlreadyGiven = True
+                    ReportHelpers.IsInputAlreadyGiven = True
                     objFrmShareSelection = New frmShareSelection
                     objDialogResult = New DialogResult
 
@@ -446,7 +446,7 @@ NEXTTSHARE:
                             ' of the selection is still added.
                             For Each objRow In objfrmActions.SelectedAccountsGrid.Rows
                                 dtrContainer = objRow.Cells(0).Value
-                                If DatabaseHelper.ListItemPresentBR(SummaryGrid, dtrContainer) = False Then
+                                If ReportHelpers.ListItemPresentBR(SummaryGrid, dtrContainer) = False Then
                                     rowIndex = SummaryGrid.Rows.Add
 
                                     ' Account names are stored in lower case.
@@ -459,7 +459,7 @@ NEXTTSHARE:
                                     SummaryGrid.Rows(rowIndex).Cells(2).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
 
                                 Else
-                                    MessageBox.Show(DatabaseHelper.Quotes(dtrContainer) & " already exists in the list.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                                    MessageBox.Show(mGlob.Quotes(dtrContainer) & " already exists in the list.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 End If
                             Next
 

@@ -173,7 +173,7 @@ Partial Public Class frmManagerPowerSearchWizard
                 ' The status is raised before the database call so the message shows while the
                 ' accounts load.
                 objStatusUpdater.OnProcessStatusUpdate("Loading... user and group accounts from scan profiles")
-                DataAccessLayer.DatabaseHelper.GetSavedUserAccounts(PresentNode.Text, allUserDictionary)
+                NtfsSecurityReports.ReportHelpers.GetSavedUserAccounts(PresentNode.Text, allUserDictionary)
                 AddAccountsFromProfile(SummaryGrid, allUserDictionary)
             End If
             If PresentNode.Nodes.Count > 0 Then

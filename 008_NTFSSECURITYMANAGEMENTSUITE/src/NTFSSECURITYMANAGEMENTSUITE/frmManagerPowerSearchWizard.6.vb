@@ -5,7 +5,7 @@ Imports NTFSSecurityManagementSuiteCommon
 Imports NTFSSecurityManagementSuiteCommon.mVariables
 Imports NTFSSecurityManagementSuiteCommon.mdlReportGlobals
 Imports NTFSSecurityManagementSuiteCommon.SearchInfo
-Imports NTFSSECURITYMANAGEMENTSUITE.DataAccessLayer
+Imports NtfsSecurityReports
 
 Namespace NTFSSECURITYMANAGEMENTSUITE
 Partial Public Class frmManagerPowerSearchWizard
@@ -29,7 +29,7 @@ Partial Public Class frmManagerPowerSearchWizard
                     ' Everything up to the first backslash is dropped, so "DOMAIN\SRV01" becomes
                     ' "SRV01". It is then stored as "\\SRV01", matching the ServerName column.
                     If InStr(strShareName, "\") <> 0 Then : strShareName = Mid(strShareName, InStr(strShareName, "\") + 1) : End If
-                    strcomputers = strcomputers + DatabaseHelper.Quotes("\\" + strShareName) + ","
+                    strcomputers = strcomputers + mGlob.Quotes("\\" + strShareName) + ","
                 Next
             End If
         End If
@@ -41,20 +41,20 @@ Partial Public Class frmManagerPowerSearchWizard
             strcomputers = "(" + Microsoft.VisualBasic.Left(strcomputers, Len(strcomputers) - 1) + ")"
             If ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.MSAccess Then
                 globalcatalog_conn = CreateObject("ADODB.Connection")
-                If DatabaseHelper.OpenConnection(globalcatalog_conn, m_DBName) Then
+                If ReportHelpers.OpenConnection(globalcatalog_conn, m_DBName) Then
                     RecordsetADO = CreateObject("ADODB.Recordset")
                     ' The body runs only when the recordset opened successfully.
-                    If Not DatabaseHelper.OpenRecordSet(RecordsetADO, "Select * from [tblShares] where [ServerName] in " & strcomputers, globalcatalog_conn, DatabaseHelper.CursorTypes.adOpenForwardOnly, DatabaseHelper.LockTypes.adLockReadOnly) = False Then
+                    If Not ReportHelpers.OpenRecordSet(RecordsetADO, "Select * from [tblShares] where [ServerName] in " & strcomputers, globalcatalog_conn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly) = False Then
                         While Not RecordsetADO.EOF
                             AddSharedFolderRow(ResultsGrid, RecordsetADO("Share Path").Value, _sharedFolderCollection, RecordsetADO("DomainName").value)
                             RecordsetADO.MoveNext()
                         End While
-                        DatabaseHelper.CloseRecordset(RecordsetADO, True)
+                        ReportHelpers.CloseRecordset(RecordsetADO, True)
                     End If
-                    DatabaseHelper.CloseConnection(globalcatalog_conn)
+                    ReportHelpers.CloseConnection(globalcatalog_conn)
                 End If
             ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.sqlServer Then
-                If DatabaseHelper.OpenDBConnectionEx(globalcatalog_conn, m_DBName) Then
+                If ReportHelpers.OpenDBConnectionEx(globalcatalog_conn, m_DBName) Then
                     ' sDatabaseName is joined directly to tblShares inside one bracket, so it must
                     ' already carry any separator it needs.
                     If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(globalcatalog_conn, RecordsetADO, "Select * from [" & sDatabaseName & "tblShares] where [ServerName] in " & strcomputers) Then
@@ -62,9 +62,9 @@ Partial Public Class frmManagerPowerSearchWizard
                             AddSharedFolderRow(ResultsGrid, RecordsetADO("Share Path").Value, _sharedFolderCollection, RecordsetADO("DomainName").value)
                             RecordsetADO.MoveNext()
                         End While
-                        DatabaseHelper.CloseRecordsetEx(RecordsetADO)
+                        ReportHelpers.CloseRecordsetEx(RecordsetADO)
                     End If
-                    DatabaseHelper.CloseDBConnectionEx(globalcatalog_conn)
+                    ReportHelpers.CloseDBConnectionEx(globalcatalog_conn)
                 End If
             End If
         End If
@@ -78,7 +78,7 @@ Partial Public Class frmManagerPowerSearchWizard
         Dim selResult As DialogResult = Windows.Forms.DialogResult.None
 
         ' This is set before the dialog opens, so it stays set even if the user cancels.
-        DatabaseHelper.IsInputAlreadyGiven = True
+        ReportHelpers.IsInputAlreadyGiven = True
         'Set the necessary values in the report info
 
         _searchInfo.IsPermissionsReport = True
@@ -123,7 +123,7 @@ Partial Public Class frmManagerPowerSearchWizard
         End If
 
         ' Cancel is enabled with one or more rows, or when any shared folder is selected.
-        cmdCancel.Enabled = CBool(ResultsGrid.Rows.Count > 0 Or DatabaseHelper.IsAnySharedFolderSelectedInListviewBR(ResultsGrid))
+        cmdCancel.Enabled = CBool(ResultsGrid.Rows.Count > 0 Or ReportHelpers.IsAnySharedFolderSelectedInListviewBR(ResultsGrid))
 
         PreviousButton.Enabled = CBool(ResultsGrid.Rows.Count > 0)
         UpdateControlStates()
@@ -193,12 +193,12 @@ Partial Public Class frmManagerPowerSearchWizard
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
             ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called whatever
             ' the back end is. Only the result for the active back end is passed on.
-            If AnyHostHasStatus(objParamValueList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.MSAccess, ReportDataContext.Gobj_Manager_DataHandler.DbName("Enumerator"), ReportDataContext.Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator")), ReportDataContext.Gobj_Manager_DataHandler.GetTableResName("Enumerator")) = True Then
+            If AnyHostHasStatus(objParamValueList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.MSAccess, StartupModule.Gobj_Manager_DataHandler.DbName("Enumerator"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.Gobj_Manager_DataHandler.GetTableResName("Enumerator")) = True Then
                 CollectSharesForHosts(objParamValueList)
             End If
             UpdateControlStates()
             ' This enables only with more than one row, unless a shared folder is selected.
-            cmdCancel.Enabled = CBool(ResultsGrid.Rows.Count > 1 Or DatabaseHelper.IsAnySharedFolderSelectedInListviewBR(ResultsGrid))
+            cmdCancel.Enabled = CBool(ResultsGrid.Rows.Count > 1 Or ReportHelpers.IsAnySharedFolderSelectedInListviewBR(ResultsGrid))
             System.Windows.Forms.Cursor.Current = Cursors.Default
         End If
     End Sub
@@ -222,13 +222,13 @@ Partial Public Class frmManagerPowerSearchWizard
 
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
-            If AnyHostHasStatus(objParamValueList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.MSAccess, ReportDataContext.Gobj_Manager_DataHandler.DbName("Enumerator"), ReportDataContext.Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator")), ReportDataContext.Gobj_Manager_DataHandler.GetTableResName("Enumerator")) = True Then
+            If AnyHostHasStatus(objParamValueList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.MSAccess, StartupModule.Gobj_Manager_DataHandler.DbName("Enumerator"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.Gobj_Manager_DataHandler.GetTableResName("Enumerator")) = True Then
                 CollectSharesForHosts(objParamValueList)
             End If
             UpdateControlStates()
 
 
-            cmdCancel.Enabled = CBool(ResultsGrid.Rows.Count > 1 Or DatabaseHelper.IsAnySharedFolderSelectedInListviewBR(ResultsGrid))
+            cmdCancel.Enabled = CBool(ResultsGrid.Rows.Count > 1 Or ReportHelpers.IsAnySharedFolderSelectedInListviewBR(ResultsGrid))
             System.Windows.Forms.Cursor.Current = Cursors.Default
 
         End If
@@ -242,17 +242,17 @@ Partial Public Class frmManagerPowerSearchWizard
         Dim strsql As String = String.Empty
         If ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.MSAccess Then
             ' Without a type filter there is no ORDER BY, so the row order is not fixed.
-            If DatabaseHelper.ISEmpty(strFilter) Then
-                strsql = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]  = " + DatabaseHelper.Quotes("\\" & ServerName)
+            If mGlob.ISEmpty(strFilter) Then
+                strsql = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]  = " + mGlob.Quotes("\\" & ServerName)
             Else
-                strsql = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]  = " + DatabaseHelper.Quotes("\\" & ServerName) + " And [Account Type] in (" & strFilter & ") order by [Account Name]"
+                strsql = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]  = " + mGlob.Quotes("\\" & ServerName) + " And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
 
         ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.sqlServer Then
-            If DatabaseHelper.ISEmpty(strFilter) Then
-                strsql = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName] = " + DatabaseHelper.Quotes("\\" & ServerName)
+            If mGlob.ISEmpty(strFilter) Then
+                strsql = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName] = " + mGlob.Quotes("\\" & ServerName)
             Else
-                strsql = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName] = " + DatabaseHelper.Quotes("\\" & ServerName) + " And [Account Type] in (" & strFilter & ") order by [Account Name]"
+                strsql = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName] = " + mGlob.Quotes("\\" & ServerName) + " And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
         End If
 
@@ -269,7 +269,7 @@ Partial Public Class frmManagerPowerSearchWizard
         ' The grid is unbound before querying, so a failed open leaves it empty.
         objgrdview.DataSource = Nothing
         If ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.MSAccess Then
-            If DatabaseHelper.OpenOLEDBConnection(oledbCn, strDBName) = True Then
+            If ReportHelpers.OpenOLEDBConnection(oledbCn, strDBName) = True Then
 
                 oledbda = New OleDbDataAdapter(strsql, oledbCn)
                 oledbda1 = New OleDbDataAdapter(dcQuery, oledbCn)
@@ -283,11 +283,11 @@ Partial Public Class frmManagerPowerSearchWizard
                 objgrdview.DataSource = dset.Tables("ResultTable")
             End If
             ' Close is called even when the open failed.
-            DatabaseHelper.CloseOLEDBConnection(oledbCn)
+            ReportHelpers.CloseOLEDBConnection(oledbCn)
         ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.sqlServer Then
             ' The connection opens with an empty name, and the query reaches the database through
             ' the three-part name [strDBName].dbo.
-            If DatabaseHelper.OpenSQLConnection(sqlCn, "") = True Then
+            If ReportHelpers.OpenSQLConnection(sqlCn, "") = True Then
                 sqlda = New SqlClient.SqlDataAdapter(strsql, sqlCn)
                 sqlda1 = New SqlClient.SqlDataAdapter(dcQuery, sqlCn)
                 dset = New DataSet
@@ -296,7 +296,7 @@ Partial Public Class frmManagerPowerSearchWizard
                 objgrdview.DataSource = dset.Tables("ResultTable")
                 sqlda = Nothing
             End If
-            DatabaseHelper.CloseSQLConnection(sqlCn, False)
+            ReportHelpers.CloseSQLConnection(sqlCn, False)
         End If
 
 
@@ -332,9 +332,9 @@ Partial Public Class frmManagerPowerSearchWizard
             If colSharedFolders.Count > 0 Then
                 For Each objColsharedFolders As String In colSharedFolders
                     If Not String.IsNullOrEmpty(objColsharedFolders) Then
-                        Strsql = "Select * from [" & sQueryResName & "tblStatus] where [Src] = " + DatabaseHelper.Quotes("\\" + objColsharedFolders) + "  And [ReportName] = " + DatabaseHelper.Quotes(shareName)
+                        Strsql = "Select * from [" & sQueryResName & "tblStatus] where [Src] = " + mGlob.Quotes("\\" + objColsharedFolders) + "  And [ReportName] = " + mGlob.Quotes(shareName)
 
-                        If Not DatabaseHelper.HasData(Strsql, DBNAME) Then
+                        If Not ReportHelpers.HasData(Strsql, DBNAME) Then
                             FindServersWithoutStatus = True
                             'Add the host to the result list
                             If Not String.IsNullOrEmpty(objColsharedFolders) AndAlso Not colSharedFoldersInfo.Contains(objColsharedFolders) Then
@@ -364,11 +364,11 @@ Partial Public Class frmManagerPowerSearchWizard
         Dim ServerNames() As String = Nothing
         sLocation = String.Empty
         ' These assignments change the shared data handler and remain in effect for later callers.
-        ReportDataContext.Gobj_Manager_DataHandler.GStr_Resource = "Reports"
-        ReportDataContext.Gobj_Manager_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
+        StartupModule.Gobj_Manager_DataHandler.GStr_Resource = "Reports"
+        StartupModule.Gobj_Manager_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
 
         obj = New NTFSManagerAnalyser.Enumerator()
-        obj.GObj_DataHandler = ReportDataContext.Gobj_Manager_DataHandler
+        obj.GObj_DataHandler = StartupModule.Gobj_Manager_DataHandler
 
         cnt = 0
 
@@ -393,9 +393,9 @@ Partial Public Class frmManagerPowerSearchWizard
 
             ' The enumerator schema is checked only when at least one server was passed in.
             If ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.MSAccess Then
-                ReportDataContext.Gobj_Manager_DataHandler.CheckDb("Enumerator")
+                StartupModule.Gobj_Manager_DataHandler.CheckDb("Enumerator")
             ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.sqlServer Then
-                ReportDataContext.Gobj_Manager_DataHandler.CheckSQLDBTables("Enumerator")
+                StartupModule.Gobj_Manager_DataHandler.CheckSQLDBTables("Enumerator")
             End If
         End If
 
@@ -418,7 +418,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
         ' When no type is chosen strFilter stays empty, and the account loaders then leave out the
         ' [Account Type] clause.
-        If Not DatabaseHelper.ISEmpty(strFilter) Then
+        If Not mGlob.ISEmpty(strFilter) Then
             strFilter = Strings.Left(strFilter, Len(strFilter) - 1)
         End If
         EnableCancelIfRows()
@@ -436,12 +436,12 @@ Partial Public Class frmManagerPowerSearchWizard
             ' becomes '\\O''Brien'.
             strservername = strservername & "'\\" & Replace(obj, "'", "''") & "',"
         Next
-        If Not DatabaseHelper.ISEmpty(strservername) Then
+        If Not mGlob.ISEmpty(strservername) Then
             strservername = Strings.Left(strservername, Len(strservername) - 1)
         End If
 
         If ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.MSAccess Then
-            If DatabaseHelper.ISEmpty(strFilter) Then
+            If mGlob.ISEmpty(strFilter) Then
                 ' DISTINCT removes duplicate account rows across the selected servers.
                 strsql = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in ( " & strservername & ")"
             Else
@@ -449,7 +449,7 @@ Partial Public Class frmManagerPowerSearchWizard
             End If
 
         ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.sqlServer Then
-            If DatabaseHelper.ISEmpty(strFilter) Then
+            If mGlob.ISEmpty(strFilter) Then
                 strsql = "Select distinct [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName] in ( " & strservername & ")"
             Else
                 strsql = "Select distinct [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName] in (" & strservername & ")  And [Account Type] in (" & strFilter & ") order by [Account Name]"
@@ -464,7 +464,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
         objgrdview.DataSource = Nothing
         If ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.MSAccess Then
-            If DatabaseHelper.OpenOLEDBConnection(oledbCn, strDBName) = True Then
+            If ReportHelpers.OpenOLEDBConnection(oledbCn, strDBName) = True Then
 
                 oledbda = New OleDbDataAdapter(strsql, oledbCn)
                 dset = New DataSet
@@ -472,18 +472,18 @@ Partial Public Class frmManagerPowerSearchWizard
                 objgrdview.DataSource = dset.Tables("ResultTable")
 
             End If
-            DatabaseHelper.CloseOLEDBConnection(oledbCn)
+            ReportHelpers.CloseOLEDBConnection(oledbCn)
 
         ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.sqlServer Then
 
-            If DatabaseHelper.OpenSQLConnection(sqlCn, "") = True Then
+            If ReportHelpers.OpenSQLConnection(sqlCn, "") = True Then
                 sqlda = New SqlClient.SqlDataAdapter(strsql, sqlCn)
                 dset = New DataSet
                 sqlda.Fill(dset, "ResultTable")
                 objgrdview.DataSource = dset.Tables("ResultTable")
                 sqlda = Nothing
             End If
-            DatabaseHelper.CloseSQLConnection(sqlCn, False)
+            ReportHelpers.CloseSQLConnection(sqlCn, False)
 
         End If
     End Sub
@@ -505,7 +505,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
         If bln_IsValidName = True Then
 
-            blnAlreadyadded = DatabaseHelper.ListItemPresentBR(SummaryGrid, strUserName)
+            blnAlreadyadded = ReportHelpers.ListItemPresentBR(SummaryGrid, strUserName)
 
             If blnAlreadyadded = False Then
                 SummaryGrid.Rows.Add(LCase(strUserName))
@@ -513,7 +513,7 @@ Partial Public Class frmManagerPowerSearchWizard
                 ' for correction.
                 AccountSearchTextBox.Text = String.Empty
             Else
-                System.Windows.Forms.MessageBox.Show(DatabaseHelper.Quotes(strUserName) & " already exists in the list.", GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                System.Windows.Forms.MessageBox.Show(mGlob.Quotes(strUserName) & " already exists in the list.", GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
 
         Else

@@ -26,7 +26,7 @@ Partial Public Class frmModifyPermissions
             PermissionChangeinfo.ReportCategory = "Permission Manager"
             PermissionChangeinfo.IspermissionReport = True
             PermissionChangeinfo.IsSearchReport = True
-            DataAccessLayer.DatabaseHelper.IsSearchReport = True
+            NtfsSecurityReports.ReportHelpers.IsSearchReport = True
             lstindex.Clear()
             SelectedAccount.Clear()
             Dim sharename As String = LastSelectedPath
@@ -212,7 +212,7 @@ NextReplace:
                                 Next
                             End If
                             ModifierLogforReplace(AppliedPermissionStr, sharename, selectedaccountname, SelectedAccountlist, " ", " ", " ", Description)
-                            DataAccessLayer.DatabaseHelper.ModifierReport(AppliedPermissionStr, sharename, replaceaccountstring, " ", True, " ", Description, " ")
+                            NtfsSecurityReports.ReportHelpers.ModifierReport(AppliedPermissionStr, sharename, replaceaccountstring, " ", True, " ", Description, " ")
                             PermissionChangeinfo = Nothing
                             PermissionModify = Nothing
                             ' The cached entries are cleared and the path is loaded again before
@@ -279,7 +279,7 @@ NextReplace:
             PermissionChangeinfo.ReportCategory = "Permission Manager"
             PermissionChangeinfo.IspermissionReport = True
             PermissionChangeinfo.IsSearchReport = True
-            DataAccessLayer.DatabaseHelper.IsSearchReport = True
+            NtfsSecurityReports.ReportHelpers.IsSearchReport = True
             lstindex.Clear()
             SelectedAccount.Clear()
 
@@ -449,7 +449,7 @@ NextReplace:
                             ' "Deny". The inheritance text comes from the same first selected
                             ' entry.
                             ModifierLogforReplace(AppliedPermissionStr, sharename, selectedaccountname, SelectedAccountlist, permissionflag, IIf(shareEnum.Shares(lstindex.Item(0)).AccessType = 0, "Allow", "Deny"), InheritanceDescription(sharename, shareEnum.Shares(lstindex.Item(0)).Propagationflag, shareEnum.Shares(lstindex.Item(0)).inheritanceflag), Description)
-                            DataAccessLayer.DatabaseHelper.ModifierReport(AppliedPermissionStr, sharename, replaceaccountstring, permissionflag, True, IIf(shareEnum.Shares(lstindex.Item(0)).AccessType = 0, "Allow", "Deny"), Description, InheritanceDescription(sharename, shareEnum.Shares(lstindex.Item(0)).Propagationflag, shareEnum.Shares(lstindex.Item(0)).inheritanceflag))
+                            NtfsSecurityReports.ReportHelpers.ModifierReport(AppliedPermissionStr, sharename, replaceaccountstring, permissionflag, True, IIf(shareEnum.Shares(lstindex.Item(0)).AccessType = 0, "Allow", "Deny"), Description, InheritanceDescription(sharename, shareEnum.Shares(lstindex.Item(0)).Propagationflag, shareEnum.Shares(lstindex.Item(0)).inheritanceflag))
 
                             PermissionChangeinfo = Nothing
                             PermissionModify = Nothing
@@ -504,7 +504,7 @@ NextReplace:
         Dim localOwner As System.Security.Principal.SecurityIdentifier
         Dim cmpName As String = ""
         Dim fullpathname As String = localitem
-        DataAccessLayer.DatabaseHelper.GetComputerNameFromUncPath(fullpathname, cmpName)
+        mGlob.GetComputerNameFromUncPath(fullpathname, cmpName)
         localOwner = CType(dirsecurity.GetOwner(GetType(System.Security.Principal.SecurityIdentifier)), System.Security.Principal.SecurityIdentifier)
         RightsLabel.Text = "Current owner: " & TranslateAccountSid(localOwner, cmpName, " ", " ")
     End Sub

@@ -27,7 +27,7 @@ Partial Public Class frmModifyPermissions
                 If Not ADConnectionManager.IsADDomainControllers And Not ADConnectionManager.IsADServers And Not ADConnectionManager.IsADWorkstations Then AdServersCheckBox.Checked = True
                 ReloadDomainTree(sender, e)
             End If
-            DataAccessLayer.DatabaseHelper.SetToolBarButtonsImage(ToolsTreeStrip, IconImageList)
+            NtfsSecurityReports.ReportHelpers.SetToolBarButtonsImage(ToolsTreeStrip, IconImageList)
         End If
     End Sub
 
@@ -55,7 +55,7 @@ Partial Public Class frmModifyPermissions
                 AdDomainControllersCheckBox.Checked = ADConnectionManager.IsADDomainControllers
                 ADConnectionManager.EnumerationMode = EnumerationType.Domain
             End If
-            DataAccessLayer.DatabaseHelper.FillTreeWithDomainsEXWithSeperator(SharesTreeView, False, False, "computers", False)
+            NtfsSecurityReports.ReportHelpers.FillTreeWithDomainsEXWithSeperator(SharesTreeView, False, False, "computers", False)
             ' An empty tree has no TopNode, and the resulting exception is only logged.
             SharesTreeView.TopNode.Expand()
         Catch ex As Exception
@@ -157,7 +157,7 @@ Partial Public Class frmModifyPermissions
                 ' server is saved with ConStatus False while ServerStatus is "Connected".
                 If EnsureConnectionSettingsFile(IO.Path.Combine(mGlob.CurrentPath1("Settings", True), "ConnectionDetails.xml"), FileSrvName, Isauthcaated, IsUseNTLM, CurrContext, ConStatus, ServerStatus) = True Then
                     If ADConnectionManager.SaveInConnectionTable(Updater.UpdaterUI, FileSrvName, OSType, Isauthcaated, IsUseNTLM, CurrContext, ConStatus, ServerStatus, ConPwd, False, True) = True Then
-                        DataAccessLayer.ReportDataContext.WriteExistingConnection(IO.Path.Combine(mGlob.CurrentPath1("Settings", True), "ConnectionDetails.xml"))
+                        NtfsSecurityReports.StartupModule.WriteExistingConnection(IO.Path.Combine(mGlob.CurrentPath1("Settings", True), "ConnectionDetails.xml"))
                     End If
                 End If
                 ' The tree is refreshed only after a successful binding.
@@ -280,7 +280,7 @@ Partial Public Class frmModifyPermissions
         ' first child carries the "torch" image is filled.
         If tnode.FirstNode.ImageKey = "torch" Then
             My.Forms.MainForm.msg.Text = "Searching servers in '" & tnode.Text & "' domain..."
-            DataAccessLayer.DatabaseHelper.FillTreeWithComputers(SharesTreeView, tnode, False, "unchecked1", "", True)
+            NtfsSecurityReports.ReportHelpers.FillTreeWithComputers(SharesTreeView, tnode, False, "unchecked1", "", True)
             ' Lets the status text repaint before it is cleared on the next line.
             Application.DoEvents()
             My.Forms.MainForm.msg.Text = ""
@@ -292,7 +292,7 @@ Partial Public Class frmModifyPermissions
             Dim KeyCode As Int16 = e.KeyCode
             Dim Shift As Int16 = e.KeyData \ &H10000
             ' A True result means the key is ignored; only keys that yield False toggle the node.
-            _checkToggleGuard = DataAccessLayer.DatabaseHelper.IgnoreKeyboardInputForNodeSelection(KeyCode)
+            _checkToggleGuard = NtfsSecurityReports.ReportHelpers.IgnoreKeyboardInputForNodeSelection(KeyCode)
             If _checkToggleGuard = False Then
                 KeyCode = 0
                 ' Net effect on the checkbox is none: Checked is flipped, the click handler swaps
@@ -357,7 +357,7 @@ Partial Public Class frmModifyPermissions
                     ADConnectionManager.EnumerationMode = EnumerationType.Domain
                 End If
                 mGlob.CheckandCreateDatabaseSettings(IO.Path.Combine(mGlob.CurrentPath1("Settings", True), "SQLServerDetails.xml"), "MDB", False, "", "", ADConnectionManager.EnumerationMode, False, ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, "ShowAll", ADConnectionManager.IsADDomainControllers, ADConnectionManager.IsADServers, ADConnectionManager.IsADWorkstations, True)
-                DataAccessLayer.ReportDataContext.WriteExistingConnection(IO.Path.Combine(mGlob.CurrentPath1("Settings", True), "ConnectionDetails.xml"))
+                NtfsSecurityReports.StartupModule.WriteExistingConnection(IO.Path.Combine(mGlob.CurrentPath1("Settings", True), "ConnectionDetails.xml"))
                 FillFileServerNodes(FolderTree)
                 Cursor.Current = Cursors.Default
                 Exit Sub
@@ -420,7 +420,7 @@ Partial Public Class frmModifyPermissions
     Private Sub OnRefreshClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
             SharesTreeView.Nodes.Clear()
-            DataAccessLayer.DatabaseHelper.FillTreeWithDomainsEXWithSeperator(SharesTreeView, False, False, "computers", False)
+            NtfsSecurityReports.ReportHelpers.FillTreeWithDomainsEXWithSeperator(SharesTreeView, False, False, "computers", False)
             SharesTreeView.TopNode.Expand()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "btnRefresh_Click")
@@ -443,7 +443,7 @@ Partial Public Class frmModifyPermissions
                     ' "unchecked" images.
                     ADConnectionManager.LoadExistingConnection(.PermissionsGrid)
                 End With
-                DataAccessLayer.DatabaseHelper.FillTreeWithDomainsEXWithSeperator(SharesTreeView, False, False, "unchecked", False)
+                NtfsSecurityReports.ReportHelpers.FillTreeWithDomainsEXWithSeperator(SharesTreeView, False, False, "unchecked", False)
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "btnAddDomains_Click")

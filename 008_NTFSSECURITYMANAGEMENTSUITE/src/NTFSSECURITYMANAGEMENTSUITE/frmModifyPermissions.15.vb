@@ -165,7 +165,7 @@ Partial Public Class frmModifyPermissions
 			End If
 			' If the lookup fails, a root node with a link for adding shares is created. If it
 			' succeeds with an empty list, nothing is added.
-			If DataAccessLayer.DatabaseHelper.GetSavedShareProfiles(arrBasicSharePFlist) = True Then
+			If NtfsSecurityReports.ReportHelpers.GetSavedShareProfiles(arrBasicSharePFlist) = True Then
 				If arrBasicSharePFlist.Count > 0 Then
 					If trvTree.Nodes.ContainsKey("SCAN SHARE") = False Then
 						trvTree.Nodes.Add("SCAN SHARE", "Scan Profiles (Shares)")
@@ -215,11 +215,11 @@ Partial Public Class frmModifyPermissions
 			Dim lblnSuccess As Boolean
 
 			Dim lnFindMode As Integer = 2
-			lblnSuccess = DataAccessLayer.DatabaseHelper.InvokeScanProfileMgr(lnFindMode, Nothing, Nothing, "IsMissing", "IsMissing")
+			lblnSuccess = NtfsSecurityReports.ReportHelpers.InvokeScanProfileMgr(lnFindMode, Nothing, Nothing, "IsMissing", "IsMissing")
 			' The "SCANROOTSlash" node must exist. Its children are cleared before the refill so
 			' that profiles are not listed twice.
 			FolderTree.Nodes.Item("SCANROOTSlash").Nodes.Clear()
-			DataAccessLayer.DatabaseHelper.FillTreeWithScanProfileComputersWithDomains(FolderTree, gobjReportInfo.LoadOnlyDomain, False, "unchecked", False, True, False, True, False, False, False)
+			NtfsSecurityReports.ReportHelpers.FillTreeWithScanProfileComputersWithDomains(FolderTree, gobjReportInfo.LoadOnlyDomain, False, "unchecked", False, True, False, True, False, False, False)
 		Catch ex As Exception
 		End Try
 	End Sub
@@ -240,7 +240,7 @@ Partial Public Class frmModifyPermissions
 	Private Sub HandleRefreshClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRefreshActive.Click
 		Try
 			SharesTreeView.Nodes.Clear()
-			DataAccessLayer.DatabaseHelper.FillTreeWithDomainsEXWithSeperator(SharesTreeView, False, False, "computers", False)
+			NtfsSecurityReports.ReportHelpers.FillTreeWithDomainsEXWithSeperator(SharesTreeView, False, False, "computers", False)
 			' TopNode is Nothing when the refill adds no nodes; the resulting exception is logged.
 			SharesTreeView.TopNode.Expand()
 		Catch ex As Exception

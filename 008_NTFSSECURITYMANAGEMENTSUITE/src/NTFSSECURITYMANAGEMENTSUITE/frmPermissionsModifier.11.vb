@@ -54,7 +54,7 @@ Partial Public Class frmPermissionsModifier
                 ADConnectionManager.EnumerationMode = Pelvera.NTFSManager.Analyser.EnumerationModes.ADAPI
             End If
 
-            DataAccessLayer.DatabaseHelper.FillTreeWithDomainsEXWithSeperator(EnterpriseTree, False, False, "computers", False)
+            NtfsSecurityReports.ReportHelpers.FillTreeWithDomainsEXWithSeperator(EnterpriseTree, False, False, "computers", False)
             ' If the fill adds no nodes, TopNode is Nothing and the exception goes to the Catch
             ' below.
             EnterpriseTree.TopNode.Expand()
@@ -185,7 +185,7 @@ Partial Public Class frmPermissionsModifier
                     ' ConnectionDetails.xml is rewritten only after the connection table save
                     ' returns True.
                     If (ADConnectionManager.SaveInConnectionTable(Updater.UpdaterUI, vsServerName, strFormatedInfo, iMode, bIsCurrentUser, vsUserName, bHasStoredCredentials, vsStatus, sPassword, False, True) = True) Then
-                        DataAccessLayer.ReportDataContext.WriteExistingConnection(System.IO.Path.Combine(mGlob.CurrentPath1("Settings", True), "ConnectionDetails.xml"))
+                        NtfsSecurityReports.StartupModule.WriteExistingConnection(System.IO.Path.Combine(mGlob.CurrentPath1("Settings", True), "ConnectionDetails.xml"))
                     End If
                 End If
                 ' The tree is refreshed after any successful binding, even when the save above
@@ -409,7 +409,7 @@ Partial Public Class frmPermissionsModifier
                 ADConnectionManager.EnumerationMode = Pelvera.NTFSManager.Analyser.EnumerationModes.ADAPI
             End If
             mGlob.CheckandCreateDatabaseSettings(System.IO.Path.Combine(mGlob.CurrentPath1("Settings", True), "SQLServerDetails.xml"), "MDB", False, "", "", ADConnectionManager.EnumerationMode, False, ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, "ShowAll", ADConnectionManager.IsADDomainControllers, ADConnectionManager.IsADServers, ADConnectionManager.IsADWorkstations, True)
-            DataAccessLayer.ReportDataContext.WriteExistingConnection(System.IO.Path.Combine(mGlob.CurrentPath1("Settings", True), "ConnectionDetails.xml"))
+            NtfsSecurityReports.StartupModule.WriteExistingConnection(System.IO.Path.Combine(mGlob.CurrentPath1("Settings", True), "ConnectionDetails.xml"))
             FillFileServerTree(FolderTree, False)
             System.Windows.Forms.Cursor.Current = Cursors.Default
         Catch ex As Exception
@@ -473,7 +473,7 @@ Partial Public Class frmPermissionsModifier
         Else
             If nTemp.FirstNode.ImageKey = "torch" Then
                 My.Forms.MainForm.msg.Text = "Searching servers in '" & nTemp.Text & "' domain..."
-                DataAccessLayer.DatabaseHelper.FillTreeWithComputers(EnterpriseTree, nTemp, False, "unchecked1", "", True)
+                NtfsSecurityReports.ReportHelpers.FillTreeWithComputers(EnterpriseTree, nTemp, False, "unchecked1", "", True)
                 ' DoEvents lets the status text paint before it is cleared.
                 System.Windows.Forms.Application.DoEvents()
                 My.Forms.MainForm.msg.Text = ""
@@ -484,7 +484,7 @@ Partial Public Class frmPermissionsModifier
     Private Sub OnTreeKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles EnterpriseTree.KeyDown
         Try
             Dim KeyCode As Short = CShort(e.KeyCode)
-            _ignoreKeyboardInput = DataAccessLayer.DatabaseHelper.IgnoreKeyboardInputForNodeSelection(KeyCode)
+            _ignoreKeyboardInput = NtfsSecurityReports.ReportHelpers.IgnoreKeyboardInputForNodeSelection(KeyCode)
 
             If _ignoreKeyboardInput = False Then
                 KeyCode = 0
@@ -535,7 +535,7 @@ Partial Public Class frmPermissionsModifier
         objfrmEnumerate.OperationMode = NTFSSecurityManagementSuiteCommon.OperationModes.AddDomain
         If objfrmEnumerate.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ADConnectionManager.LoadExistingConnection(frmConfigurationSettings.PermissionsGrid)
-            DataAccessLayer.DatabaseHelper.FillTreeWithDomainsEXWithSeperator(EnterpriseTree, False, False, "unchecked", False)
+            NtfsSecurityReports.ReportHelpers.FillTreeWithDomainsEXWithSeperator(EnterpriseTree, False, False, "unchecked", False)
         End If
     End Sub
 
@@ -543,7 +543,7 @@ Partial Public Class frmPermissionsModifier
         Try
             ' The tree is cleared first so the refill does not duplicate domains.
             EnterpriseTree.Nodes.Clear()
-            DataAccessLayer.DatabaseHelper.FillTreeWithDomainsEXWithSeperator(EnterpriseTree, False, False, "computers", False)
+            NtfsSecurityReports.ReportHelpers.FillTreeWithDomainsEXWithSeperator(EnterpriseTree, False, False, "computers", False)
             EnterpriseTree.TopNode.Expand()
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "btnRefresh_Click")

@@ -101,10 +101,10 @@ Partial Public Class frmPermissionsModifier
                         ProcessshareinputandConnect(lv_Notesel.Parent.Parent.Parent.Text & "\" & lv_Notesel.Parent.Text, True, lv_Notesel, True)
                     End If
 
-                    If DataAccessLayer.DatabaseHelper.GetComputerNameFromUncPath(_currentAccount, lv_Outpath) Then
+                    If mGlob.GetComputerNameFromUncPath(_currentAccount, lv_Outpath) Then
                         GetUserNamePasswordForDomain(lv_Outpath, lv_Share, lv_Sharedescription)
-                        If DataAccessLayer.DatabaseHelper.GetComputerDomainName(lv_Outpath, lv_Share, lv_Sharedescription, True, Me.Handle.ToInt32, lv_Domainctrl, lv_Objsd, lv_ErrorInfo) Then
-                            If Not DataAccessLayer.DatabaseHelper.ISEmpty(lv_Domainctrl) Then
+                        If mGlob.GetComputerDomainName(lv_Outpath, lv_Share, lv_Sharedescription, True, Me.Handle.ToInt32, lv_Domainctrl, lv_Objsd, lv_ErrorInfo) Then
+                            If Not mGlob.ISEmpty(lv_Domainctrl) Then
                                 ' The "EnumerateAccounts" process is routed to
                                 ' EnumerateAccounts(_currentAccount), so _currentAccount must be
                                 ' set first. The outcome is read back from IsErrorFreeStatus.
@@ -129,10 +129,10 @@ Partial Public Class frmPermissionsModifier
                     lv_Notesel.ImageKey = "File" Or lv_Notesel.Tag = "ScanShares" Then
                     _currentAccount = lv_Notesel.Name
                     _groupFilter = _currentAccount
-                    If DataAccessLayer.DatabaseHelper.GetComputerNameFromUncPath(_currentAccount, lv_Outpath) Then
+                    If mGlob.GetComputerNameFromUncPath(_currentAccount, lv_Outpath) Then
                         GetUserNamePasswordForDomain(lv_Outpath, lv_Share, lv_Sharedescription)
-                        If DataAccessLayer.DatabaseHelper.GetComputerDomainName(lv_Outpath, lv_Share, lv_Sharedescription, True, Me.Handle.ToInt32, lv_Domainctrl, lv_Objsd, lv_ErrorInfo) Then
-                            If Not DataAccessLayer.DatabaseHelper.ISEmpty(lv_Domainctrl) Then
+                        If mGlob.GetComputerDomainName(lv_Outpath, lv_Share, lv_Sharedescription, True, Me.Handle.ToInt32, lv_Domainctrl, lv_Objsd, lv_ErrorInfo) Then
+                            If Not mGlob.ISEmpty(lv_Domainctrl) Then
                                 statusupdater.StartProcess(Nothing, "EnumerateAccounts", Nothing)
                                 If IsErrorFreeStatus Then
                                     Call FillAccountGrid(SelectionGrid, SecondaryGrid)
@@ -157,11 +157,11 @@ Partial Public Class frmPermissionsModifier
                 ElseIf lv_Notesel.ImageKey = "System" Or lv_Notesel.ImageKey = "RootDir" Then
                     _currentAccount = lv_Notesel.Text
                     _groupFilter = _currentAccount
-                    If DataAccessLayer.DatabaseHelper.GetComputerNameFromUncPath(_currentAccount, lv_Outpath) Then
+                    If mGlob.GetComputerNameFromUncPath(_currentAccount, lv_Outpath) Then
 
                         GetUserNamePasswordForDomain(lv_Outpath, lv_Share, lv_Sharedescription)
-                        If DataAccessLayer.DatabaseHelper.GetComputerDomainName(lv_Outpath, lv_Share, lv_Sharedescription, True, Me.Handle.ToInt32, lv_Domainctrl, lv_Objsd, lv_ErrorInfo) Then
-                            If Not DataAccessLayer.DatabaseHelper.ISEmpty(lv_Domainctrl) Then
+                        If mGlob.GetComputerDomainName(lv_Outpath, lv_Share, lv_Sharedescription, True, Me.Handle.ToInt32, lv_Domainctrl, lv_Objsd, lv_ErrorInfo) Then
+                            If Not mGlob.ISEmpty(lv_Domainctrl) Then
                                 statusupdater.StartProcess(Nothing, "EnumerateAccounts", Nothing)
                                 If IsErrorFreeStatus Then
                                     Call FillAccountGrid(SelectionGrid, SecondaryGrid)
@@ -285,7 +285,7 @@ Partial Public Class frmPermissionsModifier
                     ' when domain selection is allowed.
                     If lv_Notesel.GetNodeCount(False) = 0 Then
                         If gobjReportInfo.AllowDomainSelection = True Then
-                            DataAccessLayer.DatabaseHelper.SetParentNodeChkImage(lv_Notesel)
+                            NtfsSecurityReports.ReportHelpers.SetParentNodeChkImage(lv_Notesel)
                         End If
                         If (lv_Notesel.Checked) Then
                             _checkedCount = _checkedCount + 1
@@ -351,9 +351,9 @@ Partial Public Class frmPermissionsModifier
         lv_ObjComputer = String.Empty
         Dim lv_ErrorInfo As Object = Nothing
         lv_ErrorMessage = ""
-        If DataAccessLayer.DatabaseHelper.GetComputerNameFromUncPath(e, lv_strServerName) Then
-            If DataAccessLayer.DatabaseHelper.GetComputerDomainName(lv_strServerName, Nothing, Nothing, True, Me.Handle.ToInt32, lv_Domainctrl, lv_ObjComputer, lv_ErrorInfo) Then
-                If Not DataAccessLayer.DatabaseHelper.ISEmpty(lv_Domainctrl) Then
+        If mGlob.GetComputerNameFromUncPath(e, lv_strServerName) Then
+            If mGlob.GetComputerDomainName(lv_strServerName, Nothing, Nothing, True, Me.Handle.ToInt32, lv_Domainctrl, lv_ObjComputer, lv_ErrorInfo) Then
+                If Not mGlob.ISEmpty(lv_Domainctrl) Then
 
                 Else
 
@@ -448,7 +448,7 @@ Partial Public Class frmPermissionsModifier
         Cursor.Current = Cursors.WaitCursor
         Try
 
-            If DataAccessLayer.DatabaseHelper.GetSavedShareProfiles(lv_Profile) = True Then
+            If NtfsSecurityReports.ReportHelpers.GetSavedShareProfiles(lv_Profile) = True Then
                 If lv_Profile.Count > 0 Then
 
                     If Not e.Nodes.ContainsKey("SCAN SHARE") Then
@@ -523,10 +523,10 @@ Partial Public Class frmPermissionsModifier
     Private Sub LoadAccounts()
 
         Dim lv_searchOption As New SearchInfo
-        DataAccessLayer.DatabaseHelper.IsInputAlreadyGiven = True
+        NtfsSecurityReports.ReportHelpers.IsInputAlreadyGiven = True
 
         lv_searchOption.IsPermissionsReport = True
-        lv_searchOption.ReportID = DataAccessLayer.DatabaseHelper.REPORT_ID
+        lv_searchOption.ReportID = NtfsSecurityReports.ReportHelpers.REPORT_ID
         lv_searchOption.EnableApplyToOption = False
 
 
@@ -539,13 +539,13 @@ Partial Public Class frmPermissionsModifier
         If lv_searchOption.AllowDomainSelection Then
             FillFileServerTree(FolderTree, False)
             LoadLocalDrives(FolderTree)
-            DataAccessLayer.DatabaseHelper.FillTreeWithScanProfileComputersWithDomains(FolderTree, lv_searchOption.LoadOnlyDomain, False, "greencomputers", False, True, False, True, False, False, False)
+            NtfsSecurityReports.ReportHelpers.FillTreeWithScanProfileComputersWithDomains(FolderTree, lv_searchOption.LoadOnlyDomain, False, "greencomputers", False, True, False, True, False, False, False)
             LoadSavedShareProfiles(FolderTree, False)
 
         Else
             FillFileServerTree(FolderTree, False)
             LoadLocalDrives(FolderTree)
-            DataAccessLayer.DatabaseHelper.FillTreeWithScanProfileComputersWithDomains(FolderTree, lv_searchOption.LoadOnlyDomain, True, "computers", False, True, False, True, False, False, False)
+            NtfsSecurityReports.ReportHelpers.FillTreeWithScanProfileComputersWithDomains(FolderTree, lv_searchOption.LoadOnlyDomain, True, "computers", False, True, False, True, False, False, False)
             LoadSavedShareProfiles(FolderTree, False)
 
         End If

@@ -301,7 +301,7 @@ Partial Public Class frmPowerSearchWizard
                 If stDC.StartsWith("*$^&@") Then
                     AddSharedFolderToGrid(GridFolderList, PresentNode.Text, PresentNode.Parent.Parent.Parent.Text)
                 ElseIf Not blnIsCancelled And Not String.IsNullOrEmpty(stDC) AndAlso PresentNode.Tag = "ShareList" Then
-                    DataAccessLayer.DatabaseHelper.GetSavedShareFolders(PresentNode.Text, dsWKSIDs)
+                    NtfsSecurityReports.ReportHelpers.GetSavedShareFolders(PresentNode.Text, dsWKSIDs)
                     _profileShares = dsWKSIDs
                     AddSharesFromProfile(GridFolderList, dsWKSIDs)
                 End If

@@ -1,5 +1,5 @@
 Imports NTFSSecurityManagementSuiteCommon
-Imports NTFSSECURITYMANAGEMENTSUITE.DataAccessLayer
+Imports NtfsSecurityReports
 
 Namespace NTFSSECURITYMANAGEMENTSUITE
 Partial Public Class frmPowerSearchWizard
@@ -175,7 +175,7 @@ Partial Public Class frmPowerSearchWizard
             If Not e Is Nothing Then
                 'Check already user selected and added to the listbox
                 Err.Clear()
-                If DatabaseHelper.ListItemPresentBR(e, m) Then Exit Sub
+                If ReportHelpers.ListItemPresentBR(e, m) Then Exit Sub
                 Err.Clear()
                 Dim sFolder As New SharedFolderInfo
                 Dim blnIncludeSubFolder As Boolean = False
@@ -190,7 +190,7 @@ Partial Public Class frmPowerSearchWizard
                 ' When no computer name can be taken from m as a UNC path, the row label gets "
                 ' (All Shares)" appended: m of "FS01" shows as "FS01 (All Shares)". A UNC path is
                 ' shown unchanged.
-                If Not DatabaseHelper.GetComputerNameFromUncPath(m, strTemp) Then
+                If Not mGlob.GetComputerNameFromUncPath(m, strTemp) Then
                     strTemp = m
                     strDisplay = " (All Shares)"
                 Else
@@ -297,7 +297,7 @@ Partial Public Class frmPowerSearchWizard
     ''' </summary>
     Private Sub AddAndSelectSharedFolder(ByRef e As ListView, ByRef m As String, ByVal o As String)
         Try
-            If DatabaseHelper.ListItemPresentBR(GridSearchResults, m) = False Then
+            If ReportHelpers.ListItemPresentBR(GridSearchResults, m) = False Then
                 AddAccountRow(GridSearchResults, m, m, "")
                 GridSearchResults.Rows(GridSearchResults.Rows.Count - 1).Selected = True
             End If
@@ -475,7 +475,7 @@ Partial Public Class frmPowerSearchWizard
                             ' accounts go to GridAccountList when ACEOption is "DACL", otherwise
                             ' to GridSearchResults.
                             If PresentNode.Tag = "UserList" Then
-                                Call DatabaseHelper.GetSavedUserAccounts(PresentNode.Text, dictProfile)
+                                Call ReportHelpers.GetSavedUserAccounts(PresentNode.Text, dictProfile)
                                 If ACEOption = "DACL" Then
                                     AddAccountsFromProfile(GridAccountList, dictProfile)
                                 Else

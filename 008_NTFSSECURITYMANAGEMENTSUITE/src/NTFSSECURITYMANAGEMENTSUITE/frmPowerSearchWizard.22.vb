@@ -78,7 +78,7 @@ Partial Public Class frmPowerSearchWizard
                             strSharePath = Trim(_frmShareSelection.DomainComboBox.Text)
                             ' A duplicate path ends the whole handler, but the Finally block still
                             ' refreshes the button states.
-                            If DataAccessLayer.DatabaseHelper.ListItemPresentBR(GridFolderList, strSharePath) Then
+                            If NtfsSecurityReports.ReportHelpers.ListItemPresentBR(GridFolderList, strSharePath) Then
                                 MsgBox("The specified share/folder UNC path already exists in the list.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, GStr_MsgCap)
                                 Exit Sub
                             End If
@@ -153,7 +153,7 @@ Partial Public Class frmPowerSearchWizard
                     If _frmUserSelection.SelectedButtonIndex = 0 Then
                         For Each mRow In _frmUserSelection.SelectedAccountsGrid.Rows
                             accountName = mRow.Cells(0).Value
-                            If DataAccessLayer.DatabaseHelper.ListItemPresentBR(GridSearchResults, accountName) = False Then
+                            If NtfsSecurityReports.ReportHelpers.ListItemPresentBR(GridSearchResults, accountName) = False Then
                                 LstIndex = GridSearchResults.Rows.Add()
                                 ' Account names are stored in lower case, but the duplicate check
                                 ' above uses the name as it came from the dialog.
@@ -165,7 +165,7 @@ Partial Public Class frmPowerSearchWizard
                                 ' text.
                                 GridSearchResults.Rows.Item(LstIndex).Cells(2).Style.Font = New Drawing.Font("Tahoma", 9, FontStyle.Underline)
                             Else
-                                MessageBox.Show(DataAccessLayer.DatabaseHelper.Quotes(accountName) & " already exists in the list.", GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                                MessageBox.Show(mGlob.Quotes(accountName) & " already exists in the list.", GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
                             End If
                             GridSearchResults.ClearSelection()
                         Next
@@ -219,14 +219,14 @@ Partial Public Class frmPowerSearchWizard
                     If _frmUserSelection.SelectedButtonIndex = 0 Then
                         For Each mRow In _frmUserSelection.SelectedAccountsGrid.Rows
                             accountName = mRow.Cells(0).Value
-                            If DataAccessLayer.DatabaseHelper.ListItemPresentBR(GridAccountList, accountName) = False Then
+                            If NtfsSecurityReports.ReportHelpers.ListItemPresentBR(GridAccountList, accountName) = False Then
                                 LstIndex = GridAccountList.Rows.Add()
                                 GridAccountList.Rows.Item(LstIndex).Cells(0).Value = LCase(accountName)
                                 GridAccountList.Rows.Item(LstIndex).Cells(2).Value = "Remove"
                                 GridAccountList.Rows.Item(LstIndex).Cells(2).Style.ForeColor = Drawing.Color.Blue
                                 GridAccountList.Rows.Item(LstIndex).Cells(2).Style.Font = New Drawing.Font("Tahoma", 9, FontStyle.Underline)
                             Else
-                                MessageBox.Show(DataAccessLayer.DatabaseHelper.Quotes(accountName) & " already exists in the list.", GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                                MessageBox.Show(mGlob.Quotes(accountName) & " already exists in the list.", GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
                             End If
                         Next
                         GridAccountList.ClearSelection()

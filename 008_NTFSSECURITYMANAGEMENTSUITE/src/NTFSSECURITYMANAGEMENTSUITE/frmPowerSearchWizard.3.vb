@@ -475,7 +475,7 @@ ErrHandler:
             folderPath = Microsoft.VisualBasic.Mid(folderPath, 1, Len(folderPath) - 1)
         End If
 
-        If Not DataAccessLayer.DatabaseHelper.IsValidUNCPathBR(folderPath) Then
+        If Not NtfsSecurityReports.ReportHelpers.IsValidUNCPathBR(folderPath) Then
             MsgBox("The Server/Shared folder UNC path UNC path is incorrect.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
             Exit Sub
         End If
@@ -483,16 +483,16 @@ ErrHandler:
         Dim shareKey As String
         ' The duplicate check compares the trimmed path against the rows already in the folder
         ' grid.
-        If DataAccessLayer.DatabaseHelper.ListItemPresentBR(Me.GridFolderList, folderPath) Then
+        If NtfsSecurityReports.ReportHelpers.ListItemPresentBR(Me.GridFolderList, folderPath) Then
             MsgBox("The specified share/folder UNC path already exists in the list.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
             Exit Sub
         End If
         ' Only when mGlob.GB_FullVersion is False, the path's computer must resolve to a non-empty
         ' domain, or nothing is added.
         If Not mGlob.GB_FullVersion Then
-            If DataAccessLayer.DatabaseHelper.GetComputerNameFromUncPath(folderPath, computerName) Then
-                If DataAccessLayer.DatabaseHelper.GetComputerDomainName(computerName, Nothing, Nothing, True, Handle.ToInt32, domainName, computerAccount, loadUsers) Then
-                    If Not DataAccessLayer.DatabaseHelper.ISEmpty(domainName) Then
+            If mGlob.GetComputerNameFromUncPath(folderPath, computerName) Then
+                If mGlob.GetComputerDomainName(computerName, Nothing, Nothing, True, Handle.ToInt32, domainName, computerAccount, loadUsers) Then
+                    If Not mGlob.ISEmpty(domainName) Then
                     Else
                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
                         Exit Sub
@@ -512,8 +512,8 @@ ErrHandler:
                 ' When no computer name can be taken from the path, the path itself is treated as
                 ' a server name, e.g. "\\srv" becomes "srv".
                 computerName = folderPath.TrimStart("\"c)
-                If DataAccessLayer.DatabaseHelper.GetComputerDomainName(computerName, Nothing, Nothing, True, Handle.ToInt32, domainName, computerAccount, loadUsers) Then
-                    If Not DataAccessLayer.DatabaseHelper.ISEmpty(domainName) Then
+                If mGlob.GetComputerDomainName(computerName, Nothing, Nothing, True, Handle.ToInt32, domainName, computerAccount, loadUsers) Then
+                    If Not mGlob.ISEmpty(domainName) Then
                     Else
                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
                         Exit Sub
@@ -532,8 +532,8 @@ ErrHandler:
 
         ' Domain lookup runs again in every version, and its result only decides the collection
         ' setup. domainName and computerAccount may still hold values from the check above.
-        DataAccessLayer.DatabaseHelper.GetComputerNameFromUncPath(folderPath, computerName)
-        If DataAccessLayer.DatabaseHelper.GetComputerDomainName(computerName, Nothing, Nothing, True, Handle.ToInt32, domainName, computerAccount, loadUsers) Then
+        mGlob.GetComputerNameFromUncPath(folderPath, computerName)
+        If mGlob.GetComputerDomainName(computerName, Nothing, Nothing, True, Handle.ToInt32, domainName, computerAccount, loadUsers) Then
             ' The collection is created on first use whether or not the lookup succeeded.
             If _selectedShares Is Nothing Then _selectedShares = New Collection
         Else
@@ -542,7 +542,7 @@ ErrHandler:
 
         ' Both values must be non-empty for the row to carry the domain. Otherwise the row is
         ' added with an empty domain.
-        If Not DataAccessLayer.DatabaseHelper.ISEmpty(domainName) And Not DataAccessLayer.DatabaseHelper.ISEmpty(computerAccount) Then
+        If Not mGlob.ISEmpty(domainName) And Not mGlob.ISEmpty(computerAccount) Then
             shareKey = String.Empty
             shareKey = "D" & domainName & "\" & computerAccount
             ' This searches for a backslash from the third character on, past the leading "\\".

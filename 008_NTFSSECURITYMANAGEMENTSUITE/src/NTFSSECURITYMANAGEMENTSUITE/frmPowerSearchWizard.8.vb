@@ -180,7 +180,7 @@ Partial Public Class frmPowerSearchWizard
                         If InStr(strServerName, "\") Then
                             strServerName = Mid(strServerName, (InStr(strServerName, "\") + 1))
                         End If
-                        ' Each host becomes a UNC name, quoted by ReportHelpers.Quotes and
+                        ' Each host becomes a UNC name, quoted by mGlob.Quotes and
                         ' followed by a comma. Hosts FS01 and FS02 build
                         ' Quotes("\\FS01"),Quotes("\\FS02"), with a trailing comma.
                         strServers = (strServers & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" + strServerName) & ",")

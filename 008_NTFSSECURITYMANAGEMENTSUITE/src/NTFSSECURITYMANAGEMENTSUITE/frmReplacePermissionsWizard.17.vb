@@ -6,7 +6,7 @@ Imports System.IO
 Imports Pelvera.Windows.Management
 Imports System.ComponentModel
 Imports NTFSSecurityManagementSuiteCommon
-Imports NTFSSECURITYMANAGEMENTSUITE.DataAccessLayer
+Imports NtfsSecurityReports
 
 #End Region
 
@@ -40,7 +40,7 @@ Partial Public Class frmReplacePermissionsWizard
                     If InStr(str1, "\") Then
                         str1 = Mid(str1, InStr(str1, "\") + 1)
                     End If
-                    str2 = str2 & DatabaseHelper.Quotes("\\" & str1) & ","
+                    str2 = str2 & mGlob.Quotes("\\" & str1) & ","
                 Next
             End If
         End If
@@ -54,9 +54,9 @@ Partial Public Class frmReplacePermissionsWizard
             ' the Ex helpers and puts tablePrefix before the table name.
             If ADConnectionManager.BackEndDatabase = 0 Then
                 obj1 = CreateObject("ADODB.Connection")
-                If DatabaseHelper.OpenConnection(obj1, dbName) = True Then
+                If ReportHelpers.OpenConnection(obj1, dbName) = True Then
                     obj2 = CreateObject("ADODB.Recordset")
-                    If DatabaseHelper.OpenRecordSet(obj2, "Select * from [tblShares] where [ServerName] in " & str2, obj1, DatabaseHelper.CursorTypes.adOpenForwardOnly, DatabaseHelper.LockTypes.adLockReadOnly) = True Then
+                    If ReportHelpers.OpenRecordSet(obj2, "Select * from [tblShares] where [ServerName] in " & str2, obj1, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly) = True Then
                         While Not obj2.EOF
                             Call AddSharedFolderToGridAndCollection(Me.PermissionsGrid, obj2("Share Path").Value, _pathCollection, obj2("DomainName").value, result2)
                             ' Once the callee sets result2 to True, the remaining rows are not
@@ -66,12 +66,12 @@ Partial Public Class frmReplacePermissionsWizard
                             End If
                             obj2.MoveNext()
                         End While
-                        Call DatabaseHelper.CloseRecordset(obj2, True)
+                        Call ReportHelpers.CloseRecordset(obj2, True)
                     End If
-                    Call DatabaseHelper.CloseConnection(obj1)
+                    Call ReportHelpers.CloseConnection(obj1)
                 End If
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                If DatabaseHelper.OpenDBConnectionEx(obj1, dbName) = True Then
+                If ReportHelpers.OpenDBConnectionEx(obj1, dbName) = True Then
                     If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(obj1, obj2, "Select * from [" & tablePrefix & "tblShares] where [ServerName] in " & str2) = True Then
                         While Not obj2.EOF
                             Call AddSharedFolderToGridAndCollection(Me.PermissionsGrid, obj2("Share Path").Value, _pathCollection, obj2("DomainName").value, result2)
@@ -80,9 +80,9 @@ Partial Public Class frmReplacePermissionsWizard
                             End If
                             obj2.MoveNext()
                         End While
-                        Call DatabaseHelper.CloseRecordsetEx(obj2)
+                        Call ReportHelpers.CloseRecordsetEx(obj2)
                     End If
-                    Call DatabaseHelper.CloseDBConnectionEx(obj1)
+                    Call ReportHelpers.CloseDBConnectionEx(obj1)
                 End If
             End If
         End If
@@ -117,20 +117,20 @@ Partial Public Class frmReplacePermissionsWizard
         Try
             If ADConnectionManager.BackEndDatabase = 0 Then
                 oConnection = CreateObject("ADODB.Connection")
-                DBOpen1 = DatabaseHelper.OpenConnection(oConnection, ReportDataContext.GObj_DataHandler.DbName("Power Search"))
+                DBOpen1 = ReportHelpers.OpenConnection(oConnection, StartupModule.GObj_DataHandler.DbName("Power Search"))
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                 ' Backend 1 also needs the table prefix for the "Power Search" database, which is
                 ' applied to the hosts table below.
-                DBOpen1 = DatabaseHelper.OpenDBConnectionEx(oConnection, ReportDataContext.GObj_DataHandler.SingleSQLDbName("Power Search"))
-                TableResName = ReportDataContext.GObj_DataHandler.GetTableResName("Power Search")
+                DBOpen1 = ReportHelpers.OpenDBConnectionEx(oConnection, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                TableResName = StartupModule.GObj_DataHandler.GetTableResName("Power Search")
             End If
 
             If DBOpen1 = True Then
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     oRecordset = CreateObject("ADODB.Recordset")
-                    DBOpen2 = DatabaseHelper.OpenRecordSet(oRecordset, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & DatabaseHelper.Quotes(taskName), oConnection, DatabaseHelper.CursorTypes.adOpenForwardOnly, DatabaseHelper.LockTypes.adLockReadOnly)
+                    DBOpen2 = ReportHelpers.OpenRecordSet(oRecordset, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(taskName), oConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
                 ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                    DBOpen2 = mGlob.OpenRecordsetEx(oConnection, oRecordset, "Select * from [" & TableResName & "tblHostsListForObjectEnum] where [TaskName] = " & DatabaseHelper.Quotes(taskName))
+                    DBOpen2 = mGlob.OpenRecordsetEx(oConnection, oRecordset, "Select * from [" & TableResName & "tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(taskName))
                 End If
 
                 If DBOpen2 = True Then
@@ -139,22 +139,22 @@ Partial Public Class frmReplacePermissionsWizard
                         If InStr(hostName, "\") Then
                             hostName = Mid(hostName, InStr(hostName, "\") + 1)
                         End If
-                        result = result & DatabaseHelper.Quotes("\\" & hostName) & ","
+                        result = result & mGlob.Quotes("\\" & hostName) & ","
                         oRecordset.MoveNext()
                     End While
                     ' The recordset is closed with the helper that matches the backend that opened
                     ' it, and it is closed before its connection.
                     If ADConnectionManager.BackEndDatabase = 0 Then
-                        Call DatabaseHelper.CloseRecordset(oRecordset, True)
+                        Call ReportHelpers.CloseRecordset(oRecordset, True)
                     Else
-                        Call DatabaseHelper.CloseRecordsetEx(oRecordset)
+                        Call ReportHelpers.CloseRecordsetEx(oRecordset)
                     End If
                 End If
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    Call DatabaseHelper.CloseConnection(oConnection)
+                    Call ReportHelpers.CloseConnection(oConnection)
                 Else
-                    Call DatabaseHelper.CloseDBConnectionEx(oConnection)
+                    Call ReportHelpers.CloseDBConnectionEx(oConnection)
                 End If
 
             End If
@@ -188,17 +188,17 @@ Partial Public Class frmReplacePermissionsWizard
         Dim str2 As String
         str2 = BuildHostList(taskName)
         ' An empty host list means no share query is run, which avoids an empty "in ()" clause.
-        If Not DatabaseHelper.ISEmpty(str2) Then
+        If Not mGlob.ISEmpty(str2) Then
             If ADConnectionManager.BackEndDatabase = 0 Then
                 obj1 = CreateObject("ADODB.Connection")
-                DBOpen1 = DatabaseHelper.OpenConnection(obj1, dbName)
+                DBOpen1 = ReportHelpers.OpenConnection(obj1, dbName)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                DBOpen1 = DatabaseHelper.OpenDBConnectionEx(obj1, dbName)
+                DBOpen1 = ReportHelpers.OpenDBConnectionEx(obj1, dbName)
             End If
             If DBOpen1 = True Then
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     obj2 = CreateObject("ADODB.Recordset")
-                    DBOpen2 = DatabaseHelper.OpenRecordSet(obj2, "Select * from [tblShares] where [ServerName] in " & str2, obj1, DatabaseHelper.CursorTypes.adOpenForwardOnly, DatabaseHelper.LockTypes.adLockReadOnly)
+                    DBOpen2 = ReportHelpers.OpenRecordSet(obj2, "Select * from [tblShares] where [ServerName] in " & str2, obj1, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
                 ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                     DBOpen2 = mGlob.OpenRecordsetEx(obj1, obj2, "Select * from [" & tablePrefix & "tblShares] where [ServerName] in " & str2)
                 End If
@@ -211,15 +211,15 @@ Partial Public Class frmReplacePermissionsWizard
                         obj2.MoveNext()
                     End While
                     If ADConnectionManager.BackEndDatabase = 0 Then
-                        Call DatabaseHelper.CloseRecordset(obj2, True)
+                        Call ReportHelpers.CloseRecordset(obj2, True)
                     Else
-                        Call DatabaseHelper.CloseRecordsetEx(obj2)
+                        Call ReportHelpers.CloseRecordsetEx(obj2)
                     End If
                 End If
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    Call DatabaseHelper.CloseConnection(obj1)
+                    Call ReportHelpers.CloseConnection(obj1)
                 Else
-                    Call DatabaseHelper.CloseDBConnectionEx(obj1)
+                    Call ReportHelpers.CloseDBConnectionEx(obj1)
                 End If
             End If
         End If

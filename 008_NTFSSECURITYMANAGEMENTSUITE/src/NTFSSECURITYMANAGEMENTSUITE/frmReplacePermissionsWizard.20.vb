@@ -162,7 +162,7 @@ Partial Public Class frmReplacePermissionsWizard
     End Sub
 
     Private Sub ShowUserProfileTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles UserProfileHelp.Click
-        Call DataAccessLayer.DatabaseHelper.ShowTipForUserProfile(StatusToolTip, ModeComboBox, ModeComboBox)
+        Call NtfsSecurityReports.ReportHelpers.ShowTipForUserProfile(StatusToolTip, ModeComboBox, ModeComboBox)
     End Sub
 
     ''' <summary>
@@ -200,7 +200,7 @@ Partial Public Class frmReplacePermissionsWizard
     ''' </summary>
     Private Sub ShowTargetProfileTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles TargetProfileHelp.Click
 
-        Call DataAccessLayer.DatabaseHelper.ShowTipForUserProfile(StatusToolTip, SourceComboBox, SourceComboBox)
+        Call NtfsSecurityReports.ReportHelpers.ShowTipForUserProfile(StatusToolTip, SourceComboBox, SourceComboBox)
 
     End Sub
 
@@ -247,7 +247,7 @@ Partial Public Class frmReplacePermissionsWizard
             ' When a saved search is loaded, its start and end strings are read from that report
             ' before the lists are shown.
             If IsSearchLoaded = True Then
-                Call DataAccessLayer.DatabaseHelper.GetSelectedSearchoptions(SearchReportName, SearchStartStringList, SearchEndStringList)
+                Call NtfsSecurityReports.ReportHelpers.GetSelectedSearchoptions(SearchReportName, SearchStartStringList, SearchEndStringList)
             End If
 
             ' Blank entries are skipped for display but still count. A list of only blanks
@@ -320,7 +320,7 @@ Partial Public Class frmReplacePermissionsWizard
             Dim objFrmFolderoption As frmReplaceFolderOptionLevels = Nothing
             objFrmFolderoption = New frmReplaceFolderOptionLevels
             If IsSearchLoaded = True Then
-                Call DataAccessLayer.DatabaseHelper.GetSelectedReplaceLevels(SearchReportName, ReplaceUptoNlevel, ReplaceonNlevel, ReplaceafterNlevel, ReplaceLeafNodes, _
+                Call NtfsSecurityReports.ReportHelpers.GetSelectedReplaceLevels(SearchReportName, ReplaceUptoNlevel, ReplaceonNlevel, ReplaceafterNlevel, ReplaceLeafNodes, _
                Subfolderlevel, ReplaceSuffix)
             End If
             ' Only the first true flag is applied, in the order on, up to, after, leaf; leaf mode
@@ -542,7 +542,7 @@ Partial Public Class frmReplacePermissionsWizard
                                 ' The duplicate test uses the name as the dialog returned it,
                                 ' while the stored cell is lower-cased. Each duplicate shows its
                                 ' own message, and the loop carries on with the remaining names.
-                                If Not DataAccessLayer.DatabaseHelper.ListItemPresentBR(AccountsGrid, strAccountName) Then
+                                If Not NtfsSecurityReports.ReportHelpers.ListItemPresentBR(AccountsGrid, strAccountName) Then
 
                                     intRowIndex = AccountsGrid.Rows.Add()
                                     AccountsGrid.Rows(intRowIndex).Cells(0).Value = LCase(strAccountName)
@@ -551,7 +551,7 @@ Partial Public Class frmReplacePermissionsWizard
                                     AccountsGrid.Rows(intRowIndex).Cells(2).Style.Font = New Drawing.Font("Tahoma", 9, FontStyle.Underline)
 
                                 Else
-                                    MessageBox.Show(DataAccessLayer.DatabaseHelper.Quotes(strAccountName) & " already exists in the list.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                                    MessageBox.Show(mGlob.Quotes(strAccountName) & " already exists in the list.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                                 End If
                             Next
                             AccountsGrid.ClearSelection()

@@ -90,7 +90,7 @@ Partial Public Class frmReplacePermissionsWizard
                 objStatusUpdater.OnProcessStatusUpdate("Loading... user and group accounts from scan profiles")
                 ' savingAccounts is new on each call, so the grid receives only this profile's
                 ' accounts.
-                DataAccessLayer.DatabaseHelper.GetSavedUserAccounts(PresentNode.Text, savingAccounts)
+                NtfsSecurityReports.ReportHelpers.GetSavedUserAccounts(PresentNode.Text, savingAccounts)
                 AddAccountsFromProfile(AccountsGrid, savingAccounts)
 
             End If

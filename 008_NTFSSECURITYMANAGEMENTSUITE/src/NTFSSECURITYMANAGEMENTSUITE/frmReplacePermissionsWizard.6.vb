@@ -63,7 +63,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                                 Call AddSharedFolderToGrid(PermissionsGrid, PresentNode.Text, PresentNode.Parent.Parent.Text)
                             End If
                         ElseIf PresentNode.Tag = "ShareList" Then
-                            DataAccessLayer.DatabaseHelper.GetSavedShareFolders(PresentNode.Text, shareList)
+                            NtfsSecurityReports.ReportHelpers.GetSavedShareFolders(PresentNode.Text, shareList)
 
                             _shareDomains = shareList
                             AddSharesFromProfile(PermissionsGrid, shareList)
@@ -439,7 +439,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
 
             ' Cancel needs more than one grid row, or a selected shared folder. Browse needs any
             ' row.
-            CancelButton.Enabled = PermissionsGrid.Rows.Count > 1 Or DataAccessLayer.DatabaseHelper.IsAnySharedFolderSelectedInListviewBR(PermissionsGrid)
+            CancelButton.Enabled = PermissionsGrid.Rows.Count > 1 Or NtfsSecurityReports.ReportHelpers.IsAnySharedFolderSelectedInListviewBR(PermissionsGrid)
             BrowseButton.Enabled = PermissionsGrid.Rows.Count > 0
 
         End Sub
@@ -466,13 +466,13 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                 ' IIf evaluates both DbName and SingleSQLDbName before choosing. Back end 0
                 ' selects DbName, any other value selects SingleSQLDbName. Missing enumeration
                 ' reports are collected only when HasMissingShareReports returns True.
-                If HasMissingShareReports(ArrDetails, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = 0, DataAccessLayer.ReportDataContext.GObj_DataHandler.DbName("Enumerator"), DataAccessLayer.ReportDataContext.GObj_DataHandler.SingleSQLDbName("Enumerator")), DataAccessLayer.ReportDataContext.GObj_DataHandler.GetTableResName("Enumerator")) Then
+                If HasMissingShareReports(ArrDetails, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = 0, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) Then
                     CollectShareEnumerationReports(ArrDetails)
                 End If
                 UpdateButtonStates()
                 ' This must follow UpdateButtonStates. It replaces the Cancel state just set,
                 ' lowering the row threshold from two to one.
-                CancelButton.Enabled = PermissionsGrid.Rows.Count > 0 Or DataAccessLayer.DatabaseHelper.IsAnySharedFolderSelectedInListviewBR(PermissionsGrid)
+                CancelButton.Enabled = PermissionsGrid.Rows.Count > 0 Or NtfsSecurityReports.ReportHelpers.IsAnySharedFolderSelectedInListviewBR(PermissionsGrid)
                 System.Windows.Forms.Cursor.Current = Cursors.Default
             End If
         End Sub
@@ -486,13 +486,13 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                 ' report name.
                 LoadHostNamesFromDatabase(REPORT_ID, ArrDetails)
                 System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-                If HasMissingShareReports(ArrDetails, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = 0, DataAccessLayer.ReportDataContext.GObj_DataHandler.DbName("Enumerator"), DataAccessLayer.ReportDataContext.GObj_DataHandler.SingleSQLDbName("Enumerator")), DataAccessLayer.ReportDataContext.GObj_DataHandler.GetTableResName("Enumerator")) Then
+                If HasMissingShareReports(ArrDetails, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = 0, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) Then
                     CollectShareEnumerationReports(ArrDetails)
                 End If
                 UpdateButtonStates()
                 ' Runs after UpdateButtonStates on purpose, so Cancel is enabled with a single
                 ' row.
-                CancelButton.Enabled = PermissionsGrid.Rows.Count > 0 Or DataAccessLayer.DatabaseHelper.IsAnySharedFolderSelectedInListviewBR(PermissionsGrid)
+                CancelButton.Enabled = PermissionsGrid.Rows.Count > 0 Or NtfsSecurityReports.ReportHelpers.IsAnySharedFolderSelectedInListviewBR(PermissionsGrid)
                 System.Windows.Forms.Cursor.Current = Cursors.Default
             End If
         End Sub

@@ -14,14 +14,14 @@ Partial Public Class frmRevokeCAP
     Private Sub ApplyInputPromptState(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Activated
 
         If PermissionInfo.ReportKey = "Report255" And Not IsSearchLoaded Then
-            If Not DataAccessLayer.DatabaseHelper.IsInputAlreadyGiven Then
+            If Not NtfsSecurityReports.ReportHelpers.IsInputAlreadyGiven Then
                 If Me.Visible Then
                     On Error Resume Next
                     If WizardTabs.SelectedTab.Text = "1" Then
                         Dim count As New Object
                         If PermissionGrid.Rows.Count = 0 Then
 
-                            DataAccessLayer.DatabaseHelper.IsInputAlreadyGiven = True
+                            NtfsSecurityReports.ReportHelpers.IsInputAlreadyGiven = True
 
                         End If
                     End If
@@ -37,7 +37,7 @@ Partial Public Class frmRevokeCAP
     ''' closes.
     ''' </summary>
     Private Sub ResetInputPrompt(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-        DataAccessLayer.DatabaseHelper.IsInputAlreadyGiven = False
+        NtfsSecurityReports.ReportHelpers.IsInputAlreadyGiven = False
     End Sub
 
     Private Sub ConfirmClose(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
@@ -71,20 +71,20 @@ Partial Public Class frmRevokeCAP
             strSharedFolder = Microsoft.VisualBasic.Mid(strSharedFolder, 1, Len(strSharedFolder) - 1)
         End If
 
-        If Not DataAccessLayer.DatabaseHelper.IsValidUNCPath(strSharedFolder) Then
+        If Not NtfsSecurityReports.ReportHelpers.IsValidUNCPath(strSharedFolder) Then
             MsgBox("The share/folder UNC path is incorrect.", MsgBoxStyle.Exclamation, GStr_MsgCap)
             Exit Sub
         End If
 
-        If DataAccessLayer.DatabaseHelper.ListItemPresentBR(PermissionGrid, strSharedFolder) = True Then
+        If NtfsSecurityReports.ReportHelpers.ListItemPresentBR(PermissionGrid, strSharedFolder) = True Then
             MsgBox("The specified share/folder UNC path already exists in the list.", MsgBoxStyle.Exclamation, GStr_MsgCap)
             Exit Sub
         End If
 
         If Not GB_FullVersion Then
-            If DataAccessLayer.DatabaseHelper.GetComputerNameFromUncPath(strSharedFolder, strComputerName) Then
-                If DataAccessLayer.DatabaseHelper.GetComputerDomainName(strComputerName, , , True, Me.Handle.ToInt32, strDomainNETBIOSName, strDomainName, objCurUserNTAccount) = True Then
-                    If DataAccessLayer.DatabaseHelper.ISEmpty(strDomainNETBIOSName) Then
+            If mGlob.GetComputerNameFromUncPath(strSharedFolder, strComputerName) Then
+                If mGlob.GetComputerDomainName(strComputerName, , , True, Me.Handle.ToInt32, strDomainNETBIOSName, strDomainName, objCurUserNTAccount) = True Then
+                    If mGlob.ISEmpty(strDomainNETBIOSName) Then
                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, GStr_MsgCap)
                         Exit Sub
                     End If
@@ -107,9 +107,9 @@ Partial Public Class frmRevokeCAP
 
         ' This lookup runs for every edition. The NetBIOS name found here goes into the Domain
         ' Name column. A failed lookup or an empty NetBIOS name stops the add.
-        If DataAccessLayer.DatabaseHelper.GetComputerNameFromUncPath(strSharedFolder, strComputerName) Then
-            If DataAccessLayer.DatabaseHelper.GetComputerDomainName(strComputerName, , , True, Me.Handle.ToInt32, strDomainNETBIOSName, strDomainName, objCurUserNTAccount) = True Then
-                If DataAccessLayer.DatabaseHelper.ISEmpty(strDomainNETBIOSName) Then
+        If mGlob.GetComputerNameFromUncPath(strSharedFolder, strComputerName) Then
+            If mGlob.GetComputerDomainName(strComputerName, , , True, Me.Handle.ToInt32, strDomainNETBIOSName, strDomainName, objCurUserNTAccount) = True Then
+                If mGlob.ISEmpty(strDomainNETBIOSName) Then
                     MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, GStr_MsgCap)
                     Exit Sub
                 End If
@@ -128,7 +128,7 @@ Partial Public Class frmRevokeCAP
 
         ' Both names must be present for the NetBIOS name to be shown. Otherwise the row is added
         ' with an empty domain.
-        If Not DataAccessLayer.DatabaseHelper.ISEmpty(strDomainNETBIOSName) And Not DataAccessLayer.DatabaseHelper.ISEmpty(strDomainName) Then
+        If Not mGlob.ISEmpty(strDomainNETBIOSName) And Not mGlob.ISEmpty(strDomainName) Then
             strCurUserIdentityName = String.Empty
             strCurUserIdentityName = "D" & strDomainNETBIOSName & "\" & strDomainName
             ' A path is accepted if it exists as either a folder or a file.
@@ -169,7 +169,7 @@ ErrHand:
             If Not DomainComboBox.Items.Count = 0 Then
                 ' The placeholder entry and empty text load nothing.
                 If (DomainComboBox.Text.ToString() <> "--Select a Profile--") And (DomainComboBox.Text.ToString <> "") Then
-                    DataAccessLayer.DatabaseHelper.GetSavedShareFolders(DomainComboBox.Text, dctUserDetails)
+                    NtfsSecurityReports.ReportHelpers.GetSavedShareFolders(DomainComboBox.Text, dctUserDetails)
                     ' StartProcess is only given a process name, so the shares for
                     ' "AddProfileShares" are handed over through this field.
                     ProfileShares = dctUserDetails
@@ -206,7 +206,7 @@ ErrHand:
                     If Microsoft.VisualBasic.Right(strSharedFolder, 1) = "\" Then
                         strSharedFolder = Microsoft.VisualBasic.Mid(strSharedFolder, 1, Len(strSharedFolder) - 1)
                     End If
-                    If Not DataAccessLayer.DatabaseHelper.IsValidUNCPath(strSharedFolder) Then
+                    If Not NtfsSecurityReports.ReportHelpers.IsValidUNCPath(strSharedFolder) Then
                         MsgBox("The share/folder UNC path is incorrect.", MsgBoxStyle.Exclamation, GStr_MsgCap)
                         ' An invalid path ends the whole profile load and resets the profile
                         ' selection. Lookup and access failures only skip that one share.
@@ -216,7 +216,7 @@ ErrHand:
 
                     ' Profile shares already in the grid are skipped without a message. A manual
                     ' add warns about duplicates instead.
-                    If DataAccessLayer.DatabaseHelper.ListItemPresentBR(objListView, strSharedFolder) = True Then
+                    If NtfsSecurityReports.ReportHelpers.ListItemPresentBR(objListView, strSharedFolder) = True Then
                         Continue For
                     End If
 
@@ -227,9 +227,9 @@ ErrHand:
                         ' aryComputerList holds hosts whose domain lookup failed. Each failing
                         ' host shows its error only once per profile load, and later shares on
                         ' that host are not looked up again.
-                        If DataAccessLayer.DatabaseHelper.GetComputerNameFromUncPath(strSharedFolder, strComputerName) AndAlso Not aryComputerList.Contains(strComputerName) Then
-                            If DataAccessLayer.DatabaseHelper.GetComputerDomainName(strComputerName, , , True, Me.Handle.ToInt32, strDomainNETBIOSName, strDomainName, objCurUserNTAccount) = True Then
-                                If DataAccessLayer.DatabaseHelper.ISEmpty(strDomainNETBIOSName) Then
+                        If mGlob.GetComputerNameFromUncPath(strSharedFolder, strComputerName) AndAlso Not aryComputerList.Contains(strComputerName) Then
+                            If mGlob.GetComputerDomainName(strComputerName, , , True, Me.Handle.ToInt32, strDomainNETBIOSName, strDomainName, objCurUserNTAccount) = True Then
+                                If mGlob.ISEmpty(strDomainNETBIOSName) Then
                                     MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, GStr_MsgCap)
                                     DomainComboBox.Text = "--Select a Profile--"
                                     Continue For
@@ -250,9 +250,9 @@ ErrHand:
                         End If
                     End If
 
-                    If DataAccessLayer.DatabaseHelper.GetComputerNameFromUncPath(strSharedFolder, strComputerName) AndAlso Not aryComputerList.Contains(strComputerName) Then
-                        If DataAccessLayer.DatabaseHelper.GetComputerDomainName(strComputerName, , , True, Me.Handle.ToInt32, strDomainNETBIOSName, strDomainName, objCurUserNTAccount) = True Then
-                            If DataAccessLayer.DatabaseHelper.ISEmpty(strDomainNETBIOSName) Then
+                    If mGlob.GetComputerNameFromUncPath(strSharedFolder, strComputerName) AndAlso Not aryComputerList.Contains(strComputerName) Then
+                        If mGlob.GetComputerDomainName(strComputerName, , , True, Me.Handle.ToInt32, strDomainNETBIOSName, strDomainName, objCurUserNTAccount) = True Then
+                            If mGlob.ISEmpty(strDomainNETBIOSName) Then
                                 MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, GStr_MsgCap)
                                 DomainComboBox.Text = "--Select a Profile--"
                                 Continue For
@@ -427,7 +427,7 @@ ErrHand:
     ''' before OnWizardLoad runs.
     ''' </summary>
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
-        DataAccessLayer.DatabaseHelper.LoadSavedShareProfiles(DomainComboBox)
+        NtfsSecurityReports.ReportHelpers.LoadSavedShareProfiles(DomainComboBox)
         MyBase.OnLoad(e)
     End Sub
 
@@ -438,20 +438,20 @@ ErrHand:
             ' A backend of 0 uses CheckDb and 1 uses CheckSQLDBTables; any other value checks no
             ' tables.
             If ADConnectionManager.BackEndDatabase = 0 Then
-                DataAccessLayer.ReportDataContext.GObj_DataHandler.CheckDb("Enumerator")
-                DataAccessLayer.ReportDataContext.GObj_DataHandler.CheckDb("ViewReport")
+                NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckDb("Enumerator")
+                NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckDb("ViewReport")
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                DataAccessLayer.ReportDataContext.GObj_DataHandler.CheckSQLDBTables("Enumerator")
-                DataAccessLayer.ReportDataContext.GObj_DataHandler.CheckSQLDBTables("ViewReport")
+                NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
+                NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckSQLDBTables("ViewReport")
             End If
 
             ' ReportKey must be set before the Activated handler and the enterprise search read
             ' it.
-            PermissionInfo.ReportKey = DataAccessLayer.DatabaseHelper.REPORT_ID
+            PermissionInfo.ReportKey = NtfsSecurityReports.ReportHelpers.REPORT_ID
             If ADConnectionManager.BackEndDatabase = 0 Then
-                DataAccessLayer.ReportDataContext.GObj_DataHandler.CheckDb("Permission Manager")
+                NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckDb("Permission Manager")
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                DataAccessLayer.ReportDataContext.GObj_DataHandler.CheckSQLDBTables("Permission Manager")
+                NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckSQLDBTables("Permission Manager")
             End If
 
             ConfigureShareGrid(PermissionGrid)
@@ -512,7 +512,7 @@ ErrHand:
 
         Dim blnAccessPath As Boolean
         Dim objResult As DialogResult = Nothing
-        DataAccessLayer.DatabaseHelper.IsInputAlreadyGiven = True
+        NtfsSecurityReports.ReportHelpers.IsInputAlreadyGiven = True
         _evaluationWarningShown = False
 
         _searchInfo.IsPermissionsReport = True
@@ -572,7 +572,7 @@ ErrHand:
 
         ' "Report" is stripped and the rest is converted to Short, e.g. "Report222" becomes 222. A
         ' rest that is not a number, or is above 32767, raises a conversion error.
-        strFolderPermissionFilterId = Replace(DataAccessLayer.DatabaseHelper.REPORT_ID, "Report", "")
+        strFolderPermissionFilterId = Replace(NtfsSecurityReports.ReportHelpers.REPORT_ID, "Report", "")
 
         ' IDs of 220 or below stop here before any host names are loaded.
         If strFolderPermissionFilterId <= 220 Then
@@ -591,7 +591,7 @@ ErrHand:
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         ' IIf evaluates both branches, so DbName and SingleSQLDbName are both called whatever the
         ' backend is. Credentials are collected only when AnyReportMissing returns true.
-        If AnyReportMissing(str_ID, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = 0, DataAccessLayer.ReportDataContext.GObj_DataHandler.DbName("Enumerator"), DataAccessLayer.ReportDataContext.GObj_DataHandler.SingleSQLDbName("Enumerator")), DataAccessLayer.ReportDataContext.GObj_DataHandler.GetTableResName("Enumerator")) Then
+        If AnyReportMissing(str_ID, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = 0, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) Then
             CollectDomainCredentials(str_ID)
         End If
 

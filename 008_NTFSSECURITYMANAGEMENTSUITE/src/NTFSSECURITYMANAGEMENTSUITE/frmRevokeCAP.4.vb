@@ -1,6 +1,6 @@
 Imports NTFSSecurityManagementSuiteCommon
 Imports Pelvera.Windows.Application.UI
-Imports NTFSSECURITYMANAGEMENTSUITE.DataAccessLayer
+Imports NtfsSecurityReports
 
 Namespace NTFSSECURITYMANAGEMENTSUITE
 Partial Public Class frmRevokeCAP
@@ -55,13 +55,13 @@ Partial Public Class frmRevokeCAP
         PermissionInfo.ApplySubFiles = IIf(IncludeCheckBox.CheckState = CheckState.Checked, True, False)
         ' Passing 0 releases any window locked for redrawing. It is repeated in the exit handler
         ' so the lock is also released after an error.
-        DatabaseHelper.LockWindowUpdate(0)
+        ReportHelpers.LockWindowUpdate(0)
         ' Setting DialogResult closes the modal wizard. After an error this line is skipped and
         ' the dialog stays open.
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
 Exit_Handler:
         Cursor.Current = Cursors.Default
-        DatabaseHelper.LockWindowUpdate(0)
+        ReportHelpers.LockWindowUpdate(0)
         Exit Sub
 Err_Handler:
         ' Resume Exit_Handler always restores the cursor and releases the window lock, even after
@@ -81,7 +81,7 @@ Err_Handler:
             ApplicableCaps.Clear()
             objStatusUpdater.OnProcessStatusUpdate("Collecting Available Central Access Policies...")
 
-            DatabaseHelper.GetComputerNameFromUncPath(PermissionGrid.Rows(0).Cells(0).Value, ComputerName)
+            mGlob.GetComputerNameFromUncPath(PermissionGrid.Rows(0).Cells(0).Value, ComputerName)
             objARKReport = CreateObject("NTFSSecAuditorRPT.ARKStandardReports")
             objARKReport.WndHandle = 0
             ' The domain controller is resolved from the first grid row only, so every policy
@@ -167,7 +167,7 @@ Err_Handler:
         Dim objARKReport As Object
         Dim strpolicy As String = String.Empty
         Dim strDomainDCName As String = String.Empty
-        DatabaseHelper.GetComputerNameFromUncPath(PermissionGrid.Rows(0).Cells(0).Value, ComputerName)
+        mGlob.GetComputerNameFromUncPath(PermissionGrid.Rows(0).Cells(0).Value, ComputerName)
         objARKReport = CreateObject("NTFSSecAuditorRPT.ARKStandardReports")
         objARKReport.WndHandle = 0
         objARKReport.GetDCName(PermissionGrid.Rows(0).Cells(1).Value, PermissionGrid.Rows(0).Cells(0).Value, AssignedDomainController)
@@ -215,7 +215,7 @@ Err_Handler:
 
 
                 Dim objARKReport As Object
-                DatabaseHelper.GetComputerNameFromUncPath(PermissionGrid.Rows(0).Cells(0).Value, ComputerName)
+                mGlob.GetComputerNameFromUncPath(PermissionGrid.Rows(0).Cells(0).Value, ComputerName)
                 objARKReport = CreateObject("NTFSSecAuditorRPT.ARKStandardReports")
                 objARKReport.WndHandle = 0
                 objARKReport.GetDCName(PermissionGrid.Rows(0).Cells(0).Value, PermissionGrid.Rows(0).Cells(0).Value, AssignedDomainController)
@@ -355,31 +355,31 @@ Err_Handler:
             DescriptionTextBox.Clear()
 
             ' Headings are written bold and each value is written normal behind one leading space.
-            DatabaseHelper.MakeBold(vbNewLine, DescriptionTextBox)
-            DatabaseHelper.MakeBold("Selected Revoke Mode:" & vbNewLine, DescriptionTextBox)
+            ReportHelpers.MakeBold(vbNewLine, DescriptionTextBox)
+            ReportHelpers.MakeBold("Selected Revoke Mode:" & vbNewLine, DescriptionTextBox)
             If ManualRadioButton.Checked = True Then
 
-                DatabaseHelper.MakeNormal(Space(1) & ManualRadioButton.Text & vbNewLine, DescriptionTextBox)
+                ReportHelpers.MakeNormal(Space(1) & ManualRadioButton.Text & vbNewLine, DescriptionTextBox)
 
                 If ConfirmCheckBox.Checked Then
-                    DatabaseHelper.MakeNormal(Space(1) & ConfirmCheckBox.Text & vbNewLine, DescriptionTextBox)
+                    ReportHelpers.MakeNormal(Space(1) & ConfirmCheckBox.Text & vbNewLine, DescriptionTextBox)
                 End If
                 If IncludeCheckBox.Checked Then
-                    DatabaseHelper.MakeNormal(Space(1) & IncludeCheckBox.Text & vbNewLine, DescriptionTextBox)
+                    ReportHelpers.MakeNormal(Space(1) & IncludeCheckBox.Text & vbNewLine, DescriptionTextBox)
                 End If
 
             ElseIf ModeRadioButton.Checked = True Then
-                DatabaseHelper.MakeNormal(Space(1) & ModeRadioButton.Text & vbNewLine, DescriptionTextBox)
+                ReportHelpers.MakeNormal(Space(1) & ModeRadioButton.Text & vbNewLine, DescriptionTextBox)
 
                 If ConfirmCheckBox.Checked Then
-                    DatabaseHelper.MakeNormal(Space(1) & ConfirmCheckBox.Text & vbNewLine, DescriptionTextBox)
+                    ReportHelpers.MakeNormal(Space(1) & ConfirmCheckBox.Text & vbNewLine, DescriptionTextBox)
                 End If
                 If IncludeCheckBox.Checked Then
-                    DatabaseHelper.MakeNormal(Space(1) & IncludeCheckBox.Text & vbNewLine, DescriptionTextBox)
+                    ReportHelpers.MakeNormal(Space(1) & IncludeCheckBox.Text & vbNewLine, DescriptionTextBox)
                 End If
             End If
-            DatabaseHelper.MakeBold(vbNewLine, DescriptionTextBox)
-            DatabaseHelper.MakeBold("Shared folder(s)/file(s):" & vbNewLine, DescriptionTextBox)
+            ReportHelpers.MakeBold(vbNewLine, DescriptionTextBox)
+            ReportHelpers.MakeBold("Shared folder(s)/file(s):" & vbNewLine, DescriptionTextBox)
 
             ' Numbering uses the grid index, so placeholder rows still take a number: the first
             ' share prints as "0. " followed by its path. With a single row, only row 0 is checked
@@ -388,20 +388,20 @@ Err_Handler:
                 For RowIndex = 0 To PermissionGrid.Rows.Count - 1
                     If Not PermissionGrid.Rows(RowIndex).Cells(0).Value = "Click here to add shared folder" Then
                         FolderName = PermissionGrid.Rows(RowIndex).Cells(0).Value
-                        DatabaseHelper.MakeNormal(RowIndex & "." & Space(1) & FolderName & vbNewLine, DescriptionTextBox)
+                        ReportHelpers.MakeNormal(RowIndex & "." & Space(1) & FolderName & vbNewLine, DescriptionTextBox)
                     End If
                 Next
             ElseIf Not PermissionGrid.Rows(RowIndex).Cells(0).Value = "Click here to add shared folder" Then
                 FolderName = PermissionGrid.Rows(0).Cells(0).Value
-                DatabaseHelper.MakeNormal(Space(1) & FolderName & vbNewLine, DescriptionTextBox)
+                ReportHelpers.MakeNormal(Space(1) & FolderName & vbNewLine, DescriptionTextBox)
             End If
 
             ' The policy name is part of the summary only when a specified policy is revoked.
             If ModeRadioButton.Checked Then
-                DatabaseHelper.MakeBold(vbNewLine, DescriptionTextBox)
-                DatabaseHelper.MakeBold("Central Access Policy Name:" & vbNewLine, DescriptionTextBox)
-                DatabaseHelper.MakeNormal(Space(1) & ReportComboBox.Text & vbNewLine, DescriptionTextBox)
-                DatabaseHelper.MakeBold(vbNewLine, DescriptionTextBox)
+                ReportHelpers.MakeBold(vbNewLine, DescriptionTextBox)
+                ReportHelpers.MakeBold("Central Access Policy Name:" & vbNewLine, DescriptionTextBox)
+                ReportHelpers.MakeNormal(Space(1) & ReportComboBox.Text & vbNewLine, DescriptionTextBox)
+                ReportHelpers.MakeBold(vbNewLine, DescriptionTextBox)
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokeCAPWizard", "LoadSelectionSummary")
@@ -426,8 +426,8 @@ Err_Handler:
 
             ' The window is locked and then released again at once, so no redraw stays suppressed
             ' during the save.
-            Call DatabaseHelper.LockWindowUpdate(Me.Handle.ToInt32)
-            Call DatabaseHelper.LockWindowUpdate(0)
+            Call ReportHelpers.LockWindowUpdate(Me.Handle.ToInt32)
+            Call ReportHelpers.LockWindowUpdate(0)
 
             strReportName = strSearchReportName
             If String.IsNullOrEmpty(strReportName) Then
@@ -438,12 +438,12 @@ Err_Handler:
 
             ' The database name depends on the backend: Access uses DbName and any other backend
             ' uses SingleSQLDbName.
-            Me.SaveSharedFolders(PermissionGrid, ConfirmCheckBox.CheckState = CheckState.Checked, IncludeCheckBox.CheckState = CheckState.Checked, DatabaseHelper.REPORT_ID, strReportName, SelectedShares, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, ReportDataContext.GObj_DataHandler.DbName("Permission Manager"), (ReportDataContext.GObj_DataHandler.SingleSQLDbName("Permission Manager"))), ReportDataContext.GObj_DataHandler.GetTableResName("Permission Manager"))
+            Me.SaveSharedFolders(PermissionGrid, ConfirmCheckBox.CheckState = CheckState.Checked, IncludeCheckBox.CheckState = CheckState.Checked, ReportHelpers.REPORT_ID, strReportName, SelectedShares, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), (StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"))
 
             If ModeRadioButton.Checked = True Then
                 ' The policy details are stored only in specified-policy mode, and they read
                 ' ReportComboBox.SelectedItem, so a policy must be selected.
-                Me.SaveCentralPolicyDetails(ReportComboBox, DatabaseHelper.REPORT_ID, strReportName, ReportComboBox.SelectedItem.ToString(), IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, ReportDataContext.GObj_DataHandler.DbName("Permission Manager"), (ReportDataContext.GObj_DataHandler.SingleSQLDbName("Permission Manager"))), ReportDataContext.GObj_DataHandler.GetTableResName("Permission Manager"))
+                Me.SaveCentralPolicyDetails(ReportComboBox, ReportHelpers.REPORT_ID, strReportName, ReportComboBox.SelectedItem.ToString(), IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), (StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"))
             End If
 
 
@@ -462,7 +462,7 @@ Err_Handler:
             ' When data collection is not to proceed, the options are handed to the revoke job and
             ' the wizard closes with OK.
             If Not blnProceedDataCollection Then
-                Me.PrepareFolderPermissionsReport(DatabaseHelper.REPORT_ID, PermissionGrid, ReportComboBox, strReportName)
+                Me.PrepareFolderPermissionsReport(ReportHelpers.REPORT_ID, PermissionGrid, ReportComboBox, strReportName)
             End If
             _isClosing = False
         Catch ex As Exception

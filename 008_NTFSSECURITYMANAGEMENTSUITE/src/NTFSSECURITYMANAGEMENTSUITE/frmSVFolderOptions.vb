@@ -211,7 +211,7 @@ End Property
         Dim pstrSharedFolderName As String
         ' Stops the grid redrawing while its rows change. Windows allows only one locked window at
         ' a time, and the matching unlock below is required.
-        DataAccessLayer.DatabaseHelper.LockWindowUpdate(SourceSharedFoldersDataGridView.Handle.ToInt32)
+        NtfsSecurityReports.ReportHelpers.LockWindowUpdate(SourceSharedFoldersDataGridView.Handle.ToInt32)
         For i = 0 To ListView.Items.Count - 1
             pstrSharedFolderName = ListView.Items.Item(i).Name
             dgRow = Nothing
@@ -233,7 +233,7 @@ End Property
                 ProcessApplyFolder(dgRow, pstrSharedFolderName, IncludeSubFolders, FolderLevel, SharedFoldersListCollection)
             End If
         Next i
-        DataAccessLayer.DatabaseHelper.LockWindowUpdate(0)
+        NtfsSecurityReports.ReportHelpers.LockWindowUpdate(0)
     End Sub
 
 

@@ -210,7 +210,7 @@ Partial Public Class frmSVWizard
 
             ElseIf Not blnIsCancelled AndAlso String.IsNullOrEmpty(strSharefoldername) = False AndAlso PresentNode.Tag = "UserList" Then
                 objStatusUpdater.OnProcessStatusUpdate("Loading... user and group accounts from scan profiles")
-                DataAccessLayer.DatabaseHelper.GetSavedUserAccounts(PresentNode.Text, objContainsAccounts)
+                NtfsSecurityReports.ReportHelpers.GetSavedUserAccounts(PresentNode.Text, objContainsAccounts)
                 ' The grid is filled once for each checked profile node, so several checked
                 ' profiles all add their accounts to the same grid.
                 AddAccountsFromProfile(AccountGridView, objContainsAccounts)

@@ -93,7 +93,7 @@ Partial Public Class frmShareSelection
             ' logged and nothing is loaded.
             If blnReload Then myTreeView.Nodes.Item("SCAN SHARE").Nodes.Clear()
 
-            If DataAccessLayer.DatabaseHelper.GetSavedShareProfiles(strProfiles) Then
+            If NtfsSecurityReports.ReportHelpers.GetSavedShareProfiles(strProfiles) Then
 
                 ' A successful query with no profiles adds neither the root nor the "Add new
                 ' profile" link.
@@ -344,7 +344,7 @@ Partial Public Class frmShareSelection
             ' = 1, Control 2 and Alt 4.
             Dim Shift As Short = CShort((e.KeyData \ &H10000))
 
-            _ignoreKeyboardSelection = DataAccessLayer.DatabaseHelper.IgnoreKeyboardInputForNodeSelection(KeyCode)
+            _ignoreKeyboardSelection = NtfsSecurityReports.ReportHelpers.IgnoreKeyboardInputForNodeSelection(KeyCode)
 
             If _ignoreKeyboardSelection = False Then
                 KeyCode = 0
@@ -462,7 +462,7 @@ Partial Public Class frmShareSelection
                     MainForm.msg.Text = ""
                 Else
                     Dim RetStruct As New DomainUserNameandPasswordInfo
-                    RetStruct = DataAccessLayer.DatabaseHelper.GetComputerDomainNameUserNamePasswordList(TVClickedNode.Text, Me.Handle.ToInt32, TVClickedNode.Parent.Text)
+                    RetStruct = NtfsSecurityReports.ReportHelpers.GetComputerDomainNameUserNamePasswordList(TVClickedNode.Text, Me.Handle.ToInt32, TVClickedNode.Parent.Text)
                     Dim blnretValue As Boolean
                     ' If the lookup with stored credentials fails, the session dialog asks for
                     ' credentials. Cancel ends the handler before the Confirm button and the check
@@ -485,7 +485,7 @@ Partial Public Class frmShareSelection
 
         'IF CHILD NODES ARE THERE THEN CHECK OR UNCHECK THEM
         If TVClickedNode.GetNodeCount(False) = 0 Then
-            DataAccessLayer.DatabaseHelper.SetParentNodeChkImage(TVClickedNode)
+            NtfsSecurityReports.ReportHelpers.SetParentNodeChkImage(TVClickedNode)
         Else
             'IF SERVER OR DOMAIN NAME IS CHECKED THEN ALL THE CHILD NODES MUST BE CHECKED
             If TVClickedNode.Tag = "server" Or TVClickedNode.Tag = "scanserver" Or TVClickedNode.Tag = "domainname" Then

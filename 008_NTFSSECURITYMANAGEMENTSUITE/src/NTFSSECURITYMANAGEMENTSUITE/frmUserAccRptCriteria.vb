@@ -131,7 +131,7 @@ Public Class frmUserAccRptCriteria
             End If
             If blnIsAccountNameValid Then
                 ' A name already in the grid is silently ignored, and the text box keeps its text.
-                If Not DataAccessLayer.DatabaseHelper.ListItemPresentBR(SelectedAccountsGrid, strAccountName) Then
+                If Not NtfsSecurityReports.ReportHelpers.ListItemPresentBR(SelectedAccountsGrid, strAccountName) Then
                     SelectedAccountsGrid.Rows.Add(strAccountName)
                     AccountNameTextBox.Text = ""
                 End If
@@ -318,7 +318,7 @@ Public Class frmUserAccRptCriteria
         Try
             ' Accounts that ListItemPresentBR already reports in the grid are skipped, so the same
             ' account reached twice adds only one row.
-            If Not DataAccessLayer.DatabaseHelper.ListItemPresentBR(SelectedAccountsGrid, strItemName) Then
+            If Not NtfsSecurityReports.ReportHelpers.ListItemPresentBR(SelectedAccountsGrid, strItemName) Then
                 AddSelectedRsToListView(SelectedAccountsGrid, strItemName, strSelectedItem, strParent)
             End If
         Catch ex As Exception
@@ -397,7 +397,7 @@ Public Class frmUserAccRptCriteria
                         Dim strLUname As String
                         For Each grdRow As DataGridViewRow In objfrmOpenstap.SelectedAccountsGrid.Rows
                             strLUname = grdRow.Cells(0).Value
-                            If DataAccessLayer.DatabaseHelper.ListItemPresentBR(SelectedAccountsGrid, strLUname) = False Then
+                            If NtfsSecurityReports.ReportHelpers.ListItemPresentBR(SelectedAccountsGrid, strLUname) = False Then
                                 intTemp = SelectedAccountsGrid.Rows.Add()
                                 ' Typed names are stored in lower case and get no Account Type
                                 ' value. A duplicate shows a message instead of being skipped
@@ -407,7 +407,7 @@ Public Class frmUserAccRptCriteria
                                 SelectedAccountsGrid.Rows(intTemp).Cells(2).Style.ForeColor = Color.Blue
                                 SelectedAccountsGrid.Rows(intTemp).Cells(2).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
                             Else
-                                MessageBox.Show(DataAccessLayer.DatabaseHelper.Quotes(strLUname) & " already exists in the list.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                                MessageBox.Show(mGlob.Quotes(strLUname) & " already exists in the list.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
                             End If
                         Next
                         SelectedAccountsGrid.ClearSelection()
@@ -535,7 +535,7 @@ Public Class frmUserAccRptCriteria
             ElseIf Not blnIsCancelled AndAlso Not String.IsNullOrEmpty(strSelectedItem) AndAlso PresentNode.Tag = "UserList" Then
 
                 objStatusUpdater.OnProcessStatusUpdate("Loading... user and group accounts from scan profiles")
-                DataAccessLayer.DatabaseHelper.GetSavedUserAccounts(PresentNode.Text, dctUserAccounts)
+                NtfsSecurityReports.ReportHelpers.GetSavedUserAccounts(PresentNode.Text, dctUserAccounts)
                 AddAccountsFromProfile(SelectedAccountsGrid, dctUserAccounts)
             End If
             If PresentNode.Nodes.Count > 0 Then
@@ -625,7 +625,7 @@ Public Class frmUserAccRptCriteria
                 For Each strUserAccount As String In dctUserAccounts.Keys
                     Dim lstUserInfo As New List(Of String)
                     dctUserAccounts.TryGetValue(strUserAccount, lstUserInfo)
-                    If Not DataAccessLayer.DatabaseHelper.ListItemPresentBR(SelectedAccountsGrid, strUserAccount) Then
+                    If Not NtfsSecurityReports.ReportHelpers.ListItemPresentBR(SelectedAccountsGrid, strUserAccount) Then
                         ' The grid may be touched from a thread other than its own. Invoke runs
                         ' the row creation on the grid's thread and waits for it to finish.
                         If objListView.InvokeRequired Then

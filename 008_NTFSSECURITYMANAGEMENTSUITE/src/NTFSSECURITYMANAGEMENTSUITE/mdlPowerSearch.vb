@@ -57,7 +57,7 @@ Public Sub SearchSharesSubNodesUsers1(ByRef PresentNode As TreeNode, ByVal blnIs
                         End If
                     ElseIf PresentNode.Tag = "UserList" Then
                         objStatusUpdater.OnProcessStatusUpdate("Loading... user and group accounts from scan profiles")
-                        DataAccessLayer.DatabaseHelper.GetSavedUserAccounts(PresentNode.Text, objProfileAccounts)
+                        NtfsSecurityReports.ReportHelpers.GetSavedUserAccounts(PresentNode.Text, objProfileAccounts)
                         If IsDACL Then
                             AddAccountsFromProfile(GridAccountList, objProfileAccounts)
                         Else

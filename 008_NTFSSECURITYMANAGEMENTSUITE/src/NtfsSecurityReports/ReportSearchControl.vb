@@ -610,7 +610,7 @@ Friend Class ReportSearchControl
     ''' <summary>
     ''' Builds the WHERE clause that both the move and the report use: event IDs joined with OR,
     ''' host/domain pairs joined with OR, then ANDed with the date range. With q standing for
-    ''' ReportHelpers.Quotes, IDs 4663 and hosts "SRV1;CORP|SRV2;CORP" give ([Event ID] =q(4663))
+    ''' mGlob.Quotes, IDs 4663 and hosts "SRV1;CORP|SRV2;CORP" give ([Event ID] =q(4663))
     ''' AND (([Host Name] = q(SRV1) AND [Domain Name] = q(CORP)) OR ([Host Name] = q(SRV2) AND
     ''' [Domain Name] = q(CORP))) AND the date range.
     ''' </summary>
