@@ -83,3 +83,35 @@ Public NotInheritable Class ProfileManagment
     End Function
 
 End Class
+
+''' <summary>The kinds of stored credential the settings screen removes.</summary>
+Public Enum StoredCredentialType
+    Generic = 1
+    DomainPassword = 2
+End Enum
+
+''' <summary>
+''' The stored credential of a profile name. Every kind lives in the one profile store
+''' ProfileManagment keeps, so Delete removes the name's row there whatever the kind.
+''' </summary>
+Public NotInheritable Class StoredCredential
+
+    Public Shared Function Delete(ByVal strUserName As String, ByVal eType As StoredCredentialType) As Boolean
+        Try
+            Dim strFile As String = Path.Combine(CurrentPath("Settings", True), PROFILE_SETTINGS)
+            If Not File.Exists(strFile) Then Return False
+            Dim dtProfiles As New DataTable("Profile")
+            dtProfiles.ReadXml(strFile)
+            dtProfiles.PrimaryKey = New DataColumn() {dtProfiles.Columns("UserName")}
+            Dim drProfile As DataRow = dtProfiles.Rows.Find(strUserName)
+            If drProfile Is Nothing Then Return False
+            dtProfiles.Rows.Remove(drProfile)
+            dtProfiles.WriteXml(strFile, XmlWriteMode.WriteSchema)
+            Return True
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, "NTFSSecurityManagementSuite-Common-ProfileManagment", "StoredCredential.Delete")
+            Return False
+        End Try
+    End Function
+
+End Class
