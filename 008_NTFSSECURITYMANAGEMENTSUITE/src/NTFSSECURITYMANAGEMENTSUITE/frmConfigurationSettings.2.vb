@@ -104,7 +104,7 @@ Partial Class frmConfigurationSettings
                 ' changed.
                 CopyShareSavedProfileDetails()
                 CopyUserSavedProfileDetails()
-                CopyGroupSavedProfileDetails()
+                CopyUserSavedProfiles()
                 CopyComputerSavedProfileDetails()
                 CopyComputerSavedProfiles()
             Else
@@ -122,11 +122,11 @@ Partial Class frmConfigurationSettings
             ' domain-settings change check runs and the database restarts below are skipped in
             ' this call, even if the storage type changed.
             If _nodeKeys IsNot Nothing AndAlso _nodeKeys.Count > 0 Then
-                NtfsSecurityReports.mGlob.CheckEval(False, "NTFS Change Auditor", "2.0.0")
+                mGlob.CheckEval(False, "NTFS Change Auditor", "2.0.0")
                 If Not (mGlob.gblnEvalExpired Or IsNothing(Trim(mGlob.gstrLicenseType))) Then
                     _profileRecords = New NtfsSecurityReports.AlertSettingsNotifier(NtfsSecurityReports.AppConstants.SettingsSection.DomainSettings)
                     If _profileRecords IsNot Nothing Then
-                        _profileRecords.CheckForChanges1(_nodeKeys, blnChanged)
+                        _profileRecords.CheckForChanges(_nodeKeys, blnChanged)
                     End If
                 End If
             ElseIf CInt(_connections) <> ADConnectionManager.BackEndDatabase Then
@@ -280,7 +280,7 @@ Partial Class frmConfigurationSettings
             End If
             ' Manual creation maps to ReadOnlyRadio. Every other creation mode maps to
             ' FullControlRadio.
-            If ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.Manual Then
+            If ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.MultipleDB Then
                 ReadOnlyRadio.Checked = True
             Else
                 FullControlRadio.Checked = True

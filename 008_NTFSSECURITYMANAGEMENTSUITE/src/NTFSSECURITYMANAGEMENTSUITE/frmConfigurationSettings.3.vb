@@ -200,7 +200,7 @@ Partial Public Class frmConfigurationSettings
 
         statusupdater.OnProcessStatusUpdate("Creating databases.....")
         Dim auditorDB = New DataHandler()
-        If ADConnectionManager.BackEndDatabase = DatabaseServer.SQLServer Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ' The SQL database names are assigned before any table is checked.
             mGlob.DBNameforSQL = mGlob.GetDBNameForSQL(ADConnectionManager.SQLDatabaseCreation)
             mGlob.TempDBNameforSQL = mGlob.GetTempDBNameForSQL(ADConnectionManager.SQLDatabaseCreation)
@@ -215,7 +215,7 @@ Partial Public Class frmConfigurationSettings
 
             statusupdater.OnProcessStatusUpdate("Finishing database creation.....")
 
-        ElseIf ADConnectionManager.BackEndDatabase = DatabaseServer.MSAccess Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             auditorDB.GStr_Path = mGlob.CurrentPath("", True)
             auditorDB.CheckDb("DomainList")
             auditorDB.CheckDb("Filter")

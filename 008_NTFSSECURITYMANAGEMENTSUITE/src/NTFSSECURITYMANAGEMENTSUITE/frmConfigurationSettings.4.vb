@@ -397,9 +397,9 @@ Partial Public Class frmConfigurationSettings
             If ReadOnlyRadio.Checked = True Then
                 ' UpdateDatabaseSettings reads this value, so it has to follow the radio for the
                 ' create flag to match.
-                ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.Yes
+                ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.MultipleDB
             Else
-                ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.No
+                ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.SingleDB
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "OptMultipleDB_CheckedChanged")

@@ -33,17 +33,17 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                     ' mode is used and the flag is passed to the settings file. Otherwise SQL
                     ' Server authentication is used.
                     If NoInheritRadio.Checked = True Then
-                        ADConnectionManager.CurrentAuthMode = ADConnectionManager.MyssdS.ssSQLSERVERAUTHMODEKERBEROS
+                        ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication
                         lCheckKerberos = True
                     Else
-                        ADConnectionManager.CurrentAuthMode = ADConnectionManager.MyssdS.ssSQLSERVERAUTHMODESQL
+                        ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.SQLAuthentication
                     End If
                     ' The settings are written to SQLServerDetails.xml in the "Settings" folder.
                     lFilePath = Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml")
                     ' The password is not written to this file; only server, user name and the
                     ' other options are. The display option is saved as "ShowAll" for
                     ' ShowAllModule and "LicensedOnly" for any other value.
-                    mGlob.CheckandCreateDatabaseSettings(lFilePath, "SQL", lCheckKerberos, lServer, lUsername, ADConnectionManager.EnumerationMode, CBool(ADConnectionManager.SQLDatabaseCreation), ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, CStr(IIf(ADConnectionManager.DisplayModules = DisplayModule.ShowAllModule, "ShowAll", "LicensedOnly")), ADConnectionManager.IsADDomainControllers, ADConnectionManager.IsADServers, ADConnectionManager.IsADWorkstations, False)
+                    mGlob.CheckandCreateDatabaseSettings(lFilePath, "SQL", lCheckKerberos, lServer, lUsername, ADConnectionManager.EnumerationMode, CBool(ADConnectionManager.SQLDatabaseCreation), ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, CStr(IIf(ADConnectionManager.DisplayModules = mGlob.ModulesToDisplay.ShowAll, "ShowAll", "LicensedOnly")), ADConnectionManager.IsADDomainControllers, ADConnectionManager.IsADServers, ADConnectionManager.IsADWorkstations, False)
                     ProfileManagment.AddProfile(lUsername, lPassword)
                     ADConnectionManager.SQLServerName = lServer
                     ADConnectionManager.SQLServerUserName = lUsername

@@ -259,22 +259,22 @@ Partial Module ReportHelpers
 
                 If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                     ' The form may not have been created yet, so every control access is guarded.
-                    If frmConfigurationSettings IsNot Nothing Then
-                        frmConfigurationSettings.rbLicensed.Checked = True
+                    If NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings IsNot Nothing Then
+                        NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.EnableOptionRadio.Checked = True
                     End If
 
                 ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
-                    If frmConfigurationSettings IsNot Nothing Then
-                        frmConfigurationSettings.rbSpecific.Checked = True
+                    If NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings IsNot Nothing Then
+                        NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.DisableOptionRadio.Checked = True
                     End If
-                    If frmConfigurationSettings IsNot Nothing Then
-                        frmConfigurationSettings.chkADDC.Checked = blnIsADDC
+                    If NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings IsNot Nothing Then
+                        NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.DomainControllersCheckBox.Checked = blnIsADDC
                     End If
-                    If frmConfigurationSettings IsNot Nothing Then
-                        frmConfigurationSettings.chkADSrvs.Checked = blnIsADSrvs
+                    If NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings IsNot Nothing Then
+                        NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.ServersCheckBox.Checked = blnIsADSrvs
                     End If
-                    If frmConfigurationSettings IsNot Nothing Then
-                        frmConfigurationSettings.chkADWstns.Checked = blnIsADWstns
+                    If NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings IsNot Nothing Then
+                        NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.WorkstationsCheckBox.Checked = blnIsADWstns
                     End If
                 End If
 
@@ -286,21 +286,21 @@ Partial Module ReportHelpers
                 End If
 
                 If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
-                    If frmConfigurationSettings IsNot Nothing Then
-                        frmConfigurationSettings.rbLicensed.Checked = True
+                    If NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings IsNot Nothing Then
+                        NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.EnableOptionRadio.Checked = True
                     End If
                 ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
-                    If frmConfigurationSettings IsNot Nothing Then
-                        frmConfigurationSettings.rbSpecific.Checked = True
+                    If NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings IsNot Nothing Then
+                        NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.DisableOptionRadio.Checked = True
                     End If
-                    If frmConfigurationSettings IsNot Nothing Then
-                        frmConfigurationSettings.chkADDC.Checked = blnIsADDC
+                    If NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings IsNot Nothing Then
+                        NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.DomainControllersCheckBox.Checked = blnIsADDC
                     End If
-                    If frmConfigurationSettings IsNot Nothing Then
-                        frmConfigurationSettings.chkADSrvs.Checked = blnIsADSrvs
+                    If NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings IsNot Nothing Then
+                        NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.ServersCheckBox.Checked = blnIsADSrvs
                     End If
-                    If frmConfigurationSettings IsNot Nothing Then
-                        frmConfigurationSettings.chkADWstns.Checked = blnIsADWstns
+                    If NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings IsNot Nothing Then
+                        NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.WorkstationsCheckBox.Checked = blnIsADWstns
                     End If
 
                 End If

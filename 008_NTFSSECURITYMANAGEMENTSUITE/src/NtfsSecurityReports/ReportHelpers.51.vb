@@ -180,12 +180,12 @@ Partial Module ReportHelpers
 
     Public Sub ShowEnumerationSettings(ByVal strNodeName As String)
         Try
-            If frmConfigurationSettings.Visible = False Then
-                frmConfigurationSettings.ToSelectNodeTag = "enumeration"
-                frmConfigurationSettings.ShowDialog()
+            If NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.Visible = False Then
+                NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.ToSelectNodeTag = "enumeration"
+                NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.ShowDialog()
                 ' Releasing the reference after the modal dialog closes means the next call starts
                 ' with a new form.
-                frmConfigurationSettings = Nothing
+                NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings = Nothing
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "ShowEnumerationSettings")
@@ -194,10 +194,10 @@ Partial Module ReportHelpers
     Public Sub ShowDatabaseSettings(ByVal strNodeName As String)
         Try
             ' The settings dialog is modal, so a second request while it is open is ignored.
-            If frmConfigurationSettings.Visible Then Exit Sub
-            frmConfigurationSettings.ToSelectNodeTag = strNodeName
-            frmConfigurationSettings.ShowDialog()
-            frmConfigurationSettings = Nothing
+            If NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.Visible Then Exit Sub
+            NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.ToSelectNodeTag = strNodeName
+            NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.ShowDialog()
+            NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings = Nothing
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "ShowDatabaseSettings")
         End Try
