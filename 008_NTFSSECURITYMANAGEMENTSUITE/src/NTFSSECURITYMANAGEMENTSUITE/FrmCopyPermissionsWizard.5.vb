@@ -122,7 +122,7 @@ Partial Public Class FrmCopyPermissionsWizard
     End Function
     Private Sub CollectDomainCredentials(ByVal HostsList4Permission As List(Of String))
 
-        Dim objUserselectedData As NTFSAuditorManager.Enumerator
+        Dim objUserselectedData As NTFSChangeAuditorAnalyser.Enumerator
         Dim objDomainSharesWrapper As List(Of NTFSSecurityManagementSuiteCommon.DomainUserNameandPasswordInfo)
         Dim strEnumeratedFolders() As String = Nothing
         objDomainSharesWrapper = New List(Of NTFSSecurityManagementSuiteCommon.DomainUserNameandPasswordInfo)
@@ -130,7 +130,7 @@ Partial Public Class FrmCopyPermissionsWizard
         ' handler.
         StartupModule.GObj_DataHandler.GStr_Resource = "Reports"
         StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
-        objUserselectedData = New NTFSAuditorManager.Enumerator
+        objUserselectedData = New NTFSChangeAuditorAnalyser.Enumerator
         objUserselectedData.GObj_DataHandler = StartupModule.GObj_DataHandler
         If Not HostsList4Permission Is Nothing Then
             If HostsList4Permission.Count > 0 Then

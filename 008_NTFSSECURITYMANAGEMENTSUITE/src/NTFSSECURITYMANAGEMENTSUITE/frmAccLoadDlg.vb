@@ -568,12 +568,12 @@ Public Class frmAccLoadDlg
     End Sub
 
     Private Sub CollectAllUserAndGroupAccounts(ByVal ServerName As String, ByVal DomainName As String, ByVal IsProfile As Boolean)
-        Dim objPPError As NTFSAuditorManager.Enumerator
+        Dim objPPError As NTFSChangeAuditorAnalyser.Enumerator
         Dim DlgReturnValue As Windows.Forms.DialogResult
         Try
             StartupModule.GObj_DataHandler.GStr_Resource = "Reports"
             StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
-            objPPError = New NTFSAuditorManager.Enumerator
+            objPPError = New NTFSChangeAuditorAnalyser.Enumerator
             objPPError.GObj_DataHandler = StartupModule.GObj_DataHandler
             objPPError.ConnectionMGRObject = NTFSSecurityManagementSuiteCommon.mVariables.gobjConnectionMGR
             objPPError.PermissionsReportFolderNameWindowHandle = Me.Handle.ToInt32
@@ -773,7 +773,7 @@ Public Class frmAccLoadDlg
 
     Private Sub LoadEnumeratedUserAndGroupDataToListViewByUserRequest(ByVal strWKSName As String, ByVal strServerName As String, ByVal IsSharePopupMenu As Boolean)
         Dim intCount As Short
-        Dim objEnumAccount As NTFSAuditorManager.Enumerator
+        Dim objEnumAccount As NTFSChangeAuditorAnalyser.Enumerator
         Dim strAccountName() As String = Nothing
         Dim strDomainName() As String = Nothing
         Dim strUserName() As String
@@ -783,7 +783,7 @@ Public Class frmAccLoadDlg
         Try
             StartupModule.GObj_DataHandler.GStr_Resource = "Power Search"
             StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
-            objEnumAccount = New NTFSAuditorManager.Enumerator
+            objEnumAccount = New NTFSChangeAuditorAnalyser.Enumerator
             objEnumAccount.GObj_DataHandler = StartupModule.GObj_DataHandler
             intCount = 0
             ReDim strAccountName(intCount + 1)

@@ -56,7 +56,7 @@ Public Class frmAccountFilter
     ''' <param name="strDCList">selected domains and their servers</param>
     ''' <param name="IsUserSelected">whether user accounts are collected</param>
     Private Sub CollectAllUserAndGroupAccounts(ByVal strDCList As Dictionary(Of String, String), ByVal IsUserSelected As Boolean)
-        Dim objEnum As NTFSAuditorManager.Enumerator
+        Dim objEnum As NTFSChangeAuditorAnalyser.Enumerator
         Dim key, User, Pass, ServerName As String
         Try
             ' These settings stay on the shared data handler after this method returns. They are
@@ -64,7 +64,7 @@ Public Class frmAccountFilter
             StartupModule.GObj_DataHandler.GStr_Resource = "Reports"
             StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
 
-            objEnum = New NTFSAuditorManager.Enumerator
+            objEnum = New NTFSChangeAuditorAnalyser.Enumerator
             objEnum.GObj_DataHandler = StartupModule.GObj_DataHandler
             objEnum.ConnectionMGRObject = NTFSSecurityManagementSuiteCommon.mVariables.gobjConnectionMGR
             ' The window handle is passed as a 32-bit integer.
@@ -489,7 +489,7 @@ Public Class frmAccountFilter
     ''' Prepares the data handler and the enumeration database for a member server.
     ''' </summary>
     Private Sub LoadMemberServerAccountsToListView(ByVal strMemberServerName As String)
-        Dim ObjNTFSAuditorEnumerator As NTFSAuditorManager.Enumerator
+        Dim ObjNTFSAuditorEnumerator As NTFSChangeAuditorAnalyser.Enumerator
         Dim IarrModuleData As Int16 = 0
         Dim sarrModuledata() As String = Nothing
 
@@ -499,7 +499,7 @@ Public Class frmAccountFilter
             StartupModule.GObj_DataHandler.GStr_Resource = "Power Search"
             StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
 
-            ObjNTFSAuditorEnumerator = New NTFSAuditorManager.Enumerator
+            ObjNTFSAuditorEnumerator = New NTFSChangeAuditorAnalyser.Enumerator
             ObjNTFSAuditorEnumerator.GObj_DataHandler = StartupModule.GObj_DataHandler
             IarrModuleData = 0
 

@@ -65,11 +65,11 @@ Partial Public Class frmApplyCAP
         Else
             _searchInfo.EnumObjectType = 2
         End If
-        frmEnterpriseWithShares.gobjReportInfo = _searchInfo
-        lResult = frmEnterpriseWithShares.ShowDialog()
+        My.Forms.frmEnterpriseWithShares.gobjReportInfo = _searchInfo
+        lResult = My.Forms.frmEnterpriseWithShares.ShowDialog()
         ' On Cancel the grid and _pendingFolders stay as they were.
         If lResult = Windows.Forms.DialogResult.Cancel Then
-            frmEnterpriseWithShares = Nothing
+            My.Forms.frmEnterpriseWithShares = Nothing
             Exit Sub
         End If
         blnIsDomainNameEmpty = False
@@ -84,8 +84,8 @@ Partial Public Class frmApplyCAP
         ' TVWMyNetwork. Passing False as blnIsCanelled lets rows be added to FolderGrid. This must
         ' run before the browser reference is cleared on the next line, because the tree is read
         ' from that form.
-        CollectSelectedShares(IIf(frmEnterpriseWithShares.tcEnterprise.SelectedIndex = 0, frmEnterpriseWithShares.tvwEnterprise, frmEnterpriseWithShares.TVWMyNetwork), False, blnIsDomainNameEmpty)
-        frmEnterpriseWithShares = Nothing
+        CollectSelectedShares(IIf(My.Forms.frmEnterpriseWithShares.tcEnterprise.SelectedIndex = 0, My.Forms.frmEnterpriseWithShares.tvwEnterprise, My.Forms.frmEnterpriseWithShares.TVWMyNetwork), False, blnIsDomainNameEmpty)
+        My.Forms.frmEnterpriseWithShares = Nothing
         '*******************************************************************
         ' Purpose : Call the function to add the collected shares to the treeview
         ' This step is necessary as the treeview of browse has a lazy Node loading and was not gettng collected into
@@ -136,7 +136,7 @@ Partial Public Class frmApplyCAP
             ' Enumeration runs only when HasMissingStatus returns True for these hosts. The
             ' Enumerator database name comes from DbName for Access and from SingleSQLDbName for
             ' any other backend.
-            If HasMissingStatus(lstPath, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = clsGeneral.enumBackEndDatabase.Access_Database, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) Then
+            If HasMissingStatus(lstPath, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) Then
                 RunShareEnumeration(lstPath)
             End If
 
@@ -493,7 +493,7 @@ Partial Public Class frmApplyCAP
             ' name.
             LoadHostNames(NtfsSecurityReports.ReportHelpers.REPORT_ID, lstPath)
             Cursor.Current = Cursors.WaitCursor
-            If HasMissingStatus(lstPath, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = clsGeneral.enumBackEndDatabase.Access_Database, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) Then
+            If HasMissingStatus(lstPath, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) Then
                 RunShareEnumeration(lstPath)
 
             End If
@@ -506,7 +506,7 @@ Partial Public Class frmApplyCAP
 
 
     Private Sub RunShareEnumeration(ByVal plstPath As List(Of String))
-        Dim objEnumerator As NTFSAuditorManager.Enumerator
+        Dim objEnumerator As NTFSChangeAuditorAnalyser.Enumerator
         Dim lstrComputerName As List(Of DomainUserNameandPasswordInfo)
         Dim larrstrShares() As String = Nothing
         Dim i As Integer
@@ -514,7 +514,7 @@ Partial Public Class frmApplyCAP
         ' These values stay set on the shared data handler after this method returns.
         NtfsSecurityReports.StartupModule.GObj_DataHandler.GStr_Resource = "Reports"
         NtfsSecurityReports.StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
-        objEnumerator = New NTFSAuditorManager.Enumerator
+        objEnumerator = New NTFSChangeAuditorAnalyser.Enumerator
         objEnumerator.GObj_DataHandler = NtfsSecurityReports.StartupModule.GObj_DataHandler
         If Not plstPath Is Nothing Then
             If plstPath.Count > 0 Then
@@ -547,9 +547,9 @@ Partial Public Class frmApplyCAP
             Next
             ' The Enumerator tables are checked before enumeration. Any backend other than Access
             ' or MsSQL gets no check.
-            If ADConnectionManager.BackEndDatabase = clsGeneral.enumBackEndDatabase.Access_Database Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = clsGeneral.enumBackEndDatabase.MsSQL_Database Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 

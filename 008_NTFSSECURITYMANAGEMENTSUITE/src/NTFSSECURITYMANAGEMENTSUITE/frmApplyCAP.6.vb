@@ -61,9 +61,9 @@ Partial Public Class frmApplyCAP
         ' table-name prefix. With any other value nothing connects and the grid is left unchanged.
         If ADConnectionManager.BackEndDatabase = 0 Then
             connection = CreateObject("ADODB.Connection")
-            isConnected = OpenConnection(connection, GObj_DataHandler.DbName("Permission Manager"))
+            isConnected = mGlob.OpenConnection(connection, GObj_DataHandler.DbName("Permission Manager"))
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            isConnected = OpenDBConnectionEx(connection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+            isConnected = mGlob.OpenDBConnectionEx(connection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             myParentFolder = GObj_DataHandler.GetTableResName("Permission Manager")
         End If
 
@@ -72,7 +72,7 @@ Partial Public Class frmApplyCAP
             If ADConnectionManager.BackEndDatabase = 0 Then
                 recordset = CreateObject("ADODB.Recordset")
                 sqlQuery = "Select * from [tblApplyCAPSharedFoldersList] where [TaskName] = " & mGlob.Quotes(taskName)
-                isRecordsetOpened = OpenRecordSet(recordset, sqlQuery, connection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
+                isRecordsetOpened = mGlob.OpenRecordSet(recordset, sqlQuery, connection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                 sqlQuery = "Select * from [" & myParentFolder & "tblApplyCAPSharedFoldersList] where [TaskName] = " & mGlob.Quotes(taskName)
                 isRecordsetOpened = OpenRecordsetEx(connection, recordset, sqlQuery)
@@ -135,16 +135,16 @@ Partial Public Class frmApplyCAP
                 Loop
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    CloseRecordset(recordset)
+                    mGlob.CloseRecordset(recordset)
                 Else
                     Call ReportHelpers.CloseRecordsetEx(recordset)
 
                 End If
             End If
             If ADConnectionManager.BackEndDatabase = 0 Then
-                CloseConnection(connection)
+                mGlob.CloseConnection(connection)
             Else
-                Call CloseDBConnectionEx(connection)
+                Call mGlob.CloseDBConnectionEx(connection)
             End If
         End If
 
@@ -170,10 +170,10 @@ Partial Public Class frmApplyCAP
 
 
                 connection = CreateObject("ADODB.Connection")
-                isConnected = OpenConnection(connection, GObj_DataHandler.DbName("Permission Manager"))
+                isConnected = mGlob.OpenConnection(connection, GObj_DataHandler.DbName("Permission Manager"))
             Else
                 Call ReportHelpers.ZapSQLTable("[PermissionManagertblApplyCAPSearchReports]", GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & mGlob.Quotes(capName))
-                isConnected = OpenDBConnectionEx(connection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                isConnected = mGlob.OpenDBConnectionEx(connection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
 
             If isConnected Then
@@ -183,7 +183,7 @@ Partial Public Class frmApplyCAP
                     recordset = CreateObject("ADODB.Recordset")
                     ' The condition 1=2 returns no rows. It opens an empty recordset with the
                     ' table's columns, ready for AddNew.
-                    isRecordsetOpened = OpenRecordSet(recordset, "Select * from [tblApplyCAPSearchReports] where 1=2", connection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
+                    isRecordsetOpened = mGlob.OpenRecordSet(recordset, "Select * from [tblApplyCAPSearchReports] where 1=2", connection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 Else
                     isRecordsetOpened = OpenRecordsetEx(connection, recordset, "Select * from [PermissionManagertblApplyCAPSearchReports] where 1=2")
                 End If
@@ -206,16 +206,16 @@ Partial Public Class frmApplyCAP
 
                     If ADConnectionManager.BackEndDatabase = 0 Then
 
-                        CloseRecordset(recordset)
+                        mGlob.CloseRecordset(recordset)
                     Else
                         Call ReportHelpers.CloseRecordsetEx(recordset)
                     End If
                 End If
                 If ADConnectionManager.BackEndDatabase = 0 Then
 
-                    CloseConnection(connection)
+                    mGlob.CloseConnection(connection)
                 Else
-                    Call CloseDBConnectionEx(connection)
+                    Call mGlob.CloseDBConnectionEx(connection)
                 End If
 
             End If
@@ -322,15 +322,15 @@ Partial Public Class frmApplyCAP
             Me.ChangeLink.Enabled = False
             Me.CapCombo.Enabled = True
         Catch ex As Exception
-            Dim errorInfo As New ExceptionInfo
-            errorInfo.kim = ex
+            Dim errorInfo As New ErrorDialog
+            errorInfo.Error = ex
 
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmApplyCAPWizard", "CollectAvailableCentralPolicy")
             ' Only an exception message of exactly "Access is denied" (ignoring case) gets its own
             ' prompt. Every other failure shows the generic collect error. Both are shown through
             ' Invoke on the form's thread.
-            If String.Equals(errorInfo.kim.Message.ToString(), "Access is denied", StringComparison.InvariantCultureIgnoreCase) Then
-                Me.Invoke(New ResultDelegate(Of MsgBoxResult)(AddressOf errorInfo.kin))
+            If String.Equals(errorInfo.Error.Message.ToString(), "Access is denied", StringComparison.InvariantCultureIgnoreCase) Then
+                Me.Invoke(New ResultDelegate(Of MsgBoxResult)(AddressOf errorInfo.ShowError))
             Else
                 Me.Invoke(New ResultDelegate(Of MsgBoxResult)(AddressOf ShowCollectError))
             End If

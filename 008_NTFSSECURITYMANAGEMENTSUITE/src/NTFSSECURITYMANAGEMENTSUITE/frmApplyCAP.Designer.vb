@@ -733,5 +733,64 @@ Partial Class frmApplyCAP
         Me.PerformLayout()
 
     End Sub
+    Friend WithEvents AddButton As System.Windows.Forms.Button
+    Friend WithEvents AddSourceFolderInfoButton As System.Windows.Forms.Button
+    Friend WithEvents AppliesToLabel As System.Windows.Forms.Label
+    Friend WithEvents AppliesToTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents ApplyToSubFoldersCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents BackButton As System.Windows.Forms.Button
+    Friend WithEvents BrowseButton As System.Windows.Forms.Button
+    Friend WithEvents CapCombo As System.Windows.Forms.ComboBox
+    Friend WithEvents CapList As System.Windows.Forms.ListView
+    Friend WithEvents CapPolicyLabel As System.Windows.Forms.Label
+    Friend WithEvents ChangeInfoButton As System.Windows.Forms.Button
+    Friend WithEvents ChangeLink As System.Windows.Forms.LinkLabel
+    Friend WithEvents DescriptionLabel As System.Windows.Forms.Label
+    Friend WithEvents DescriptionTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents DividerLine As Microsoft.VisualBasic.PowerPacks.LineShape
+    Friend WithEvents ExampleLabel As System.Windows.Forms.Label
+    Friend WithEvents ExportCurrentCapButton As System.Windows.Forms.Button
+    Friend WithEvents ExportInfoButton As System.Windows.Forms.Button
+    Friend WithEvents FolderGrid As System.Windows.Forms.DataGridView
+    Friend WithEvents FolderPathLabel As System.Windows.Forms.Label
+    Friend WithEvents FolderPathList As System.Windows.Forms.ListView
+    Friend WithEvents FolderPathTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents FrameRectangle As Microsoft.VisualBasic.PowerPacks.RectangleShape
+    Friend WithEvents HiddenLabel As System.Windows.Forms.Label
+    Friend WithEvents ImportButton As System.Windows.Forms.Button
+    Friend WithEvents ImportInfoButton As System.Windows.Forms.Button
+    Friend WithEvents IncludeFilesCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents MainTabs As System.Windows.Forms.TabControl
+    Friend WithEvents NextButton As System.Windows.Forms.Button
+    Friend WithEvents PageDetails As System.Windows.Forms.TabPage
+    Friend WithEvents PageFolders As System.Windows.Forms.TabPage
+    Friend WithEvents PageStep1 As System.Windows.Forms.TabPage
+    Friend WithEvents PageSummary As System.Windows.Forms.TabPage
+    Friend WithEvents PageTemplate As System.Windows.Forms.TabPage
+    Friend WithEvents PermissionEntriesLabel As System.Windows.Forms.Label
+    Friend WithEvents RemoveButton As System.Windows.Forms.Button
+    Friend WithEvents ReportDescriptionTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents ReportNameTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents RulesIntroLabel As System.Windows.Forms.Label
+    Friend WithEvents RulesTree As System.Windows.Forms.TreeView
+    Friend WithEvents ScanProfileCombo As System.Windows.Forms.ComboBox
+    Friend WithEvents ScanProfilesLabel As System.Windows.Forms.Label
+    Friend WithEvents SelectionSummaryLabel As System.Windows.Forms.Label
+    Friend WithEvents ShapesContainer As Microsoft.VisualBasic.PowerPacks.ShapeContainer
+    Friend WithEvents ShareProfileInfoButton As System.Windows.Forms.Button
+    Friend WithEvents StepTabs As System.Windows.Forms.TabControl
+    Friend WithEvents SummaryTextBox As System.Windows.Forms.RichTextBox
+    Friend WithEvents TemplateDescriptionLabel As System.Windows.Forms.Label
+    Friend WithEvents TemplateNameLabel As System.Windows.Forms.Label
+    Friend WithEvents ToolTipFour As System.Windows.Forms.ToolTip
+    Friend WithEvents ToolTipOne As System.Windows.Forms.ToolTip
+    Friend WithEvents ToolTipThree As System.Windows.Forms.ToolTip
+    Friend WithEvents ToolTipTwo As System.Windows.Forms.ToolTip
+    Friend WithEvents AccessHeader As System.Windows.Forms.ColumnHeader
+    Friend WithEvents DomainHeader As System.Windows.Forms.ColumnHeader
+    Friend WithEvents FolderPathHeader As System.Windows.Forms.ColumnHeader
+    Friend WithEvents PrincipalHeader As System.Windows.Forms.ColumnHeader
+    Friend WithEvents TypeHeader As System.Windows.Forms.ColumnHeader
+    Friend Shadows WithEvents CancelButton As System.Windows.Forms.Button
 End Class
 End Namespace

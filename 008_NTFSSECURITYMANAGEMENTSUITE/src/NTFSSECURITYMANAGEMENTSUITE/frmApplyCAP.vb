@@ -92,12 +92,17 @@ Partial Public Class frmApplyCAP
     Private WithEvents objStatusUpdater As New Pelvera.Windows.Application.UI.ProcessStatusUpdater(False)
     Private _selectedCapName As String = String.Empty
     Private _computerName As String = String.Empty
-    Private _dacClient As New DynamicAccessControl.GetDAC
+    Private _dacClient As New NTFSManagerDataCom.DynamicAccessControl.GetDAC
     ''' <summary>
     ''' This is a public field, so any code holding the form can overwrite it. It starts empty
     ''' rather than Nothing.
     ''' </summary>
     Public _DomainController As String = String.Empty
+    ''' <summary>A saved search the wizard opens with (SearchReportName), and the name of a new one.</summary>
+    Public Property IsSearchLoaded As Boolean
+    Public Property SearchReportName As String = String.Empty
+    Public Property TempReportName As String = String.Empty
+    Public Property IsInputFromProgram As Boolean
     ''' <summary>
     ''' This stays Nothing until it is assigned.
     ''' </summary>

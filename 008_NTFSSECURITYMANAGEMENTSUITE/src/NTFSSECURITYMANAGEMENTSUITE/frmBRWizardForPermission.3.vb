@@ -463,7 +463,7 @@ ErrorCatch:
         ''' </summary>
         Private Sub PrepareUserGroupEnumeration()
             Dim i As Short
-            Dim objEnum As NTFSAuditorManager.Enumerator
+            Dim objEnum As NTFSChangeAuditorAnalyser.Enumerator
             Dim objDCNode As System.Windows.Forms.TreeNode
             Dim strComputerName As String
             Dim myNode As System.Windows.Forms.TreeNode
@@ -471,7 +471,7 @@ ErrorCatch:
             ' These settings stay on the shared data handler after this method returns.
             StartupModule.GObj_DataHandler.GStr_Resource = "Reports"
             StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
-            objEnum = New NTFSAuditorManager.Enumerator
+            objEnum = New NTFSChangeAuditorAnalyser.Enumerator
             objEnum.GObj_DataHandler = StartupModule.GObj_DataHandler
             objDCNode = tvwSelected.Nodes("dc")
             If Not objDCNode Is Nothing Then

@@ -36,7 +36,7 @@ Partial Public Class frmBRWizardForPermission
     End Sub
 
     Private Sub CollectSharePaths(ByVal usernamelist As List(Of String))
-        Dim objReportManager As NTFSAuditorManager.Enumerator
+        Dim objReportManager As NTFSChangeAuditorAnalyser.Enumerator
         Dim udtComputerName As NTFSSecurityManagementSuiteCommon.DomainUserNameandPasswordInfo
         Dim udtComputerNameList As List(Of NTFSSecurityManagementSuiteCommon.DomainUserNameandPasswordInfo)
         Dim i As Integer
@@ -47,7 +47,7 @@ Partial Public Class frmBRWizardForPermission
         ' it receives this same handler object.
         GObj_DataHandler.GStr_Resource = "Reports"
         GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
-        objReportManager = New NTFSAuditorManager.Enumerator
+        objReportManager = New NTFSChangeAuditorAnalyser.Enumerator
         objReportManager.GObj_DataHandler = GObj_DataHandler
 
         ' An empty list still runs the table check and the enumeration, with no computers.
@@ -105,7 +105,7 @@ Partial Public Class frmBRWizardForPermission
     Private Sub CollectSelectedShares2()
         ' sCount is a Short, so the children of "shares" must stay at or below 32,767.
         Dim sCount As Short
-        Dim objReportManager As NTFSAuditorManager.Enumerator
+        Dim objReportManager As NTFSChangeAuditorAnalyser.Enumerator
         Dim udtComputerNameList As List(Of NTFSSecurityManagementSuiteCommon.DomainUserNameandPasswordInfo)
 
         Dim node As TreeNode
@@ -115,7 +115,7 @@ Partial Public Class frmBRWizardForPermission
         udtComputerNameList = New List(Of NTFSSecurityManagementSuiteCommon.DomainUserNameandPasswordInfo)
         GObj_DataHandler.GStr_Resource = "Reports"
         GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
-        objReportManager = New NTFSAuditorManager.Enumerator
+        objReportManager = New NTFSChangeAuditorAnalyser.Enumerator
         objReportManager.GObj_DataHandler = GObj_DataHandler
 
         node = tvwSelected.Nodes("shares")

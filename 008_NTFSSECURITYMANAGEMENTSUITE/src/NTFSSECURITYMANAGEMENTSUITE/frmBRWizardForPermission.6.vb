@@ -367,7 +367,7 @@ Partial Public Class frmBRWizardForPermission
         ' data handler.
         StartupModule.GObj_DataHandler.GStr_Resource = "Reports"
         StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
-        Dim objTempEnum As New NTFSAuditorManager.Enumerator
+        Dim objTempEnum As New NTFSChangeAuditorAnalyser.Enumerator
         objTempEnum.GObj_DataHandler = StartupModule.GObj_DataHandler
         intIndex = 0
         If objCol.Count > 0 Then

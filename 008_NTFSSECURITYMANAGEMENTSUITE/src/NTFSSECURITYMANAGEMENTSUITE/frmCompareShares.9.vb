@@ -256,7 +256,7 @@ ErrorHandler:
     'Start the collection process for PC-180
     'All new shares present in dictionary will be collected
     Private Sub CollectShareFolders(ByVal ServerList As List(Of String), ByVal IsRefreshEnumeration As Boolean)
-        Dim Obj As NTFSAuditorManager.Enumerator = Nothing
+        Dim Obj As NTFSChangeAuditorAnalyser.Enumerator = Nothing
         'PC-3308
         Dim s As String() = Nothing
         Dim oCred As New List(Of NTFSSecurityManagementSuiteCommon.DomainUserNameandPasswordInfo)
@@ -266,7 +266,7 @@ ErrorHandler:
             NtfsSecurityReports.StartupModule.GObj_DataHandler.GStr_Resource = "Comparison"
             NtfsSecurityReports.StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
 
-            Obj = New NTFSAuditorManager.Enumerator
+            Obj = New NTFSChangeAuditorAnalyser.Enumerator
             Obj.GObj_DataHandler = NtfsSecurityReports.StartupModule.GObj_DataHandler
 
             If Not ServerList Is Nothing Then

@@ -350,7 +350,7 @@ L1:
             ' Only SQL Server table names carry a resource prefix.
             strSavedSearchResName = StartupModule.GObj_DataHandler.GetTableResName("Permission Manager")
         End If
-        Dim enumdata As New NTFSAuditorManager.Enumerator()
+        Dim enumdata As New NTFSChangeAuditorAnalyser.Enumerator()
 
         If blnSuccess Then
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then

@@ -41,7 +41,7 @@ Partial Public Class frmDACWizardForPermission
     ''' enumerator with no entries.
     ''' </summary>
     Private Sub CollectSharesForServers(ByVal listOfshares As List(Of String))
-        Dim objEnum As NTFSAuditorManager.Enumerator
+        Dim objEnum As NTFSChangeAuditorAnalyser.Enumerator
         Dim lstAuthenticationInfo As New List(Of DomainUserNameandPasswordInfo)
         Dim strFolder() As String = Nothing
 
@@ -49,7 +49,7 @@ Partial Public Class frmDACWizardForPermission
         ' enumerator.
         StartupModule.GObj_DataHandler.GStr_Resource = "Reports"
         StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
-        objEnum = New NTFSAuditorManager.Enumerator()
+        objEnum = New NTFSChangeAuditorAnalyser.Enumerator()
         objEnum.GObj_DataHandler = StartupModule.GObj_DataHandler
         If Not listOfshares Is Nothing Then
             If listOfshares.Count > 0 Then
@@ -105,7 +105,7 @@ Partial Public Class frmDACWizardForPermission
     ''' </summary>
     Private Sub CollectSelectedShares3()
         Dim intCount As Short
-        Dim objEnum As NTFSAuditorManager.Enumerator
+        Dim objEnum As NTFSChangeAuditorAnalyser.Enumerator
         Dim strFolder() As String = Nothing
         Dim objrootnodeShare As TreeNode, objnodeShare As TreeNode
         Dim strText As String
@@ -113,7 +113,7 @@ Partial Public Class frmDACWizardForPermission
 
         StartupModule.GObj_DataHandler.GStr_Resource = "Reports"
         StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
-        objEnum = New NTFSAuditorManager.Enumerator()
+        objEnum = New NTFSChangeAuditorAnalyser.Enumerator()
         objEnum.GObj_DataHandler = StartupModule.GObj_DataHandler
         objrootnodeShare = tvwSelected.Nodes("shares")
         If Not objrootnodeShare Is Nothing Then

@@ -278,7 +278,7 @@ Partial Public Class frmDACWizardForPermission
     End Function
     Private Sub PrepareUserGroupEnumeration(ServerList As List(Of String))
 
-        Dim objEnum As NTFSAuditorManager.Enumerator
+        Dim objEnum As NTFSChangeAuditorAnalyser.Enumerator
         Dim strAllServerList() As String = Nothing
         Dim strServer As String
         Dim strServerName As String = String.Empty
@@ -287,7 +287,7 @@ Partial Public Class frmDACWizardForPermission
         StartupModule.GObj_DataHandler.GStr_Resource = "Reports"
         StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
         'Collection will only contains the objects to be enumerated.
-        objEnum = New NTFSAuditorManager.Enumerator
+        objEnum = New NTFSChangeAuditorAnalyser.Enumerator
         objEnum.GObj_DataHandler = StartupModule.GObj_DataHandler
 
         intAllServers = 0

@@ -398,7 +398,7 @@ Partial Public Class frmDACWizardForPermission
         ' restored afterwards.
         NtfsSecurityReports.StartupModule.GObj_DataHandler.GStr_Resource = "Reports"
         NtfsSecurityReports.StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
-        Dim ob As New NTFSAuditorManager.Enumerator
+        Dim ob As New NTFSChangeAuditorAnalyser.Enumerator
         ob.GObj_DataHandler = NtfsSecurityReports.StartupModule.GObj_DataHandler
         Dim AllUsersGroupsNode As TreeNode
         Dim UserNodeText As String

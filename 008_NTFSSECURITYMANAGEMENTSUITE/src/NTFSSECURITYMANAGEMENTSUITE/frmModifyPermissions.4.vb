@@ -63,12 +63,12 @@ Partial Public Class frmModifyPermissions
         Dim serverNames(), serverName, fullName As String
         Dim credentials As DomainUserNameandPasswordInfo
         Dim oDomainUserNameandPasswordInfolist As List(Of DomainUserNameandPasswordInfo)
-        Dim folderEnumerator As NTFSAuditorManager.Enumerator
+        Dim folderEnumerator As NTFSChangeAuditorAnalyser.Enumerator
         serverNames = Nothing
         oDomainUserNameandPasswordInfolist = New List(Of DomainUserNameandPasswordInfo)
         StartupModule.GObj_DataHandler.GStr_Resource = "Reports"
         StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
-        folderEnumerator = New NTFSAuditorManager.Enumerator
+        folderEnumerator = New NTFSChangeAuditorAnalyser.Enumerator
         folderEnumerator.GObj_DataHandler = StartupModule.GObj_DataHandler
         If serverList IsNot Nothing Then
             If serverList.Count > 0 Then

@@ -295,7 +295,7 @@ Partial Public Class frmPermissionsModifier
     ''' <remarks></remarks>
     Private Sub CollectSharesForServers(ByVal pColl_Servers As List(Of String), ByVal pBln_IsRefresh As Boolean)
         Dim myColl_ComputerDomainNameandPasswordInfo As Generic.List(Of DomainUserNameandPasswordInfo)
-        Dim myobjdtg As NTFSAuditorManager.Enumerator
+        Dim myobjdtg As NTFSChangeAuditorAnalyser.Enumerator
         Dim strCollection() As String = Nothing
 
         myColl_ComputerDomainNameandPasswordInfo = New Generic.List(Of DomainUserNameandPasswordInfo)
@@ -307,7 +307,7 @@ Partial Public Class frmPermissionsModifier
         Dim DiskDrivesDomainNameandPasswordInfo As DomainUserNameandPasswordInfo
 
 
-        myobjdtg = New NTFSAuditorManager.Enumerator
+        myobjdtg = New NTFSChangeAuditorAnalyser.Enumerator
         myobjdtg.GObj_DataHandler = StartupModule.GObj_DataHandler
         If pColl_Servers IsNot Nothing Then
 

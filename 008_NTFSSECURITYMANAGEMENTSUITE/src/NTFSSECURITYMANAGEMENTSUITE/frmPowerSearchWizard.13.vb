@@ -89,12 +89,12 @@ Partial Public Class frmPowerSearchWizard
         Dim strTemp As String
         Dim strIndex As Short = 0
         Dim arrColumnValue() As String = Nothing
-        Dim objEnumerator As NTFSAuditorManager.Enumerator
+        Dim objEnumerator As NTFSChangeAuditorAnalyser.Enumerator
 
         Try
             GObj_DataHandler.GStr_Resource = "Power Search"
             GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
-            objEnumerator = New NTFSAuditorManager.Enumerator
+            objEnumerator = New NTFSChangeAuditorAnalyser.Enumerator
             objEnumerator.GObj_DataHandler = GObj_DataHandler
             strIndex = 0
             ReDim arrColumnValue(strIndex + 1)

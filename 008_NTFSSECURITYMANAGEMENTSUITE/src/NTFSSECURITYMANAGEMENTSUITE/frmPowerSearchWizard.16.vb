@@ -178,7 +178,7 @@ Partial Public Class frmPowerSearchWizard
     ''' Collect all the User and group accounts for the selected domain
     ''' </summary>
     Private Sub CollectAllUserAndGroupAccounts(ByVal strTaskName As String, ByVal strDomainName As String)
-        Dim objCollectUsrGrp As NTFSAuditorManager.Enumerator
+        Dim objCollectUsrGrp As NTFSChangeAuditorAnalyser.Enumerator
         Dim strPassword As String
         Dim strUsername As String
         Try
@@ -187,7 +187,7 @@ Partial Public Class frmPowerSearchWizard
             GObj_DataHandler.GStr_Resource = "Reports"
             GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
 
-            objCollectUsrGrp = New NTFSAuditorManager.Enumerator
+            objCollectUsrGrp = New NTFSChangeAuditorAnalyser.Enumerator
             objCollectUsrGrp.GObj_DataHandler = GObj_DataHandler
             objCollectUsrGrp.ConnectionMGRObject = gobjConnectionMGR
             objCollectUsrGrp.PermissionsReportFolderNameWindowHandle = Handle.ToInt32

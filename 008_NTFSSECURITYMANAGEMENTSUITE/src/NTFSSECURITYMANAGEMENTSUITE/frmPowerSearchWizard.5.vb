@@ -137,7 +137,7 @@ Partial Public Class frmPowerSearchWizard
     ''' </summary>
     Private Sub LoadSharesFromPaths(ByVal lstPaths As Generic.List(Of String))
 
-        Dim objEnumerator As NTFSAuditorManager.Enumerator
+        Dim objEnumerator As NTFSChangeAuditorAnalyser.Enumerator
         Dim objAccountInfo As Generic.List(Of DomainUserNameandPasswordInfo)
         Dim strArr() As String = Nothing
 
@@ -146,7 +146,7 @@ Partial Public Class frmPowerSearchWizard
         StartupModule.GObj_DataHandler.GStr_Resource = "Reports"
         StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
 
-        objEnumerator = New NTFSAuditorManager.Enumerator
+        objEnumerator = New NTFSChangeAuditorAnalyser.Enumerator
         objEnumerator.GObj_DataHandler = StartupModule.GObj_DataHandler
 
         If lstPaths IsNot Nothing Then
@@ -214,7 +214,7 @@ Partial Public Class frmPowerSearchWizard
     ''' </summary>
     Private Sub LoadSharesFromDatabase(ByRef strTaskName As String)
 
-        Dim objEnumerator As NTFSAuditorManager.Enumerator
+        Dim objEnumerator As NTFSChangeAuditorAnalyser.Enumerator
         Dim objAccountInfo As Generic.List(Of DomainUserNameandPasswordInfo)
         Dim objDBConnection As Object = Nothing
         Dim objRecordSet As Object = Nothing
@@ -248,7 +248,7 @@ Partial Public Class frmPowerSearchWizard
 
         End If
 
-        objEnumerator = New NTFSAuditorManager.Enumerator
+        objEnumerator = New NTFSChangeAuditorAnalyser.Enumerator
 
 
         If blnDB = True Then

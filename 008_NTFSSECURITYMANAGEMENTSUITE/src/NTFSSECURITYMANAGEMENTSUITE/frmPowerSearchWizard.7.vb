@@ -337,7 +337,7 @@ Partial Public Class frmPowerSearchWizard
 
     Private Sub PrepareServerShares(ByVal ListofServerNames As List(Of String))
         Dim intRowCount As Short
-        Dim objEnumerator As NTFSAuditorManager.Enumerator
+        Dim objEnumerator As NTFSChangeAuditorAnalyser.Enumerator
         Dim ServerName As String
         Dim Servername1 As String
         Dim ArryResNames() As String = Nothing
@@ -345,7 +345,7 @@ Partial Public Class frmPowerSearchWizard
         StartupModule.GObj_DataHandler.GStr_Resource = "Reports"
         StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
 
-        objEnumerator = New NTFSAuditorManager.Enumerator
+        objEnumerator = New NTFSChangeAuditorAnalyser.Enumerator
         objEnumerator.GObj_DataHandler = StartupModule.GObj_DataHandler
         intRowCount = 0
         If ListofServerNames.Count > 0 Then

@@ -95,7 +95,7 @@ Partial Public Class frmRevokeCAP
     ''' Field initializers run when the form is constructed, before InitializeComponent, so this
     ''' service exists before any control does.
     ''' </summary>
-    Dim DacService As DynamicAccessControl.GetDAC = New DynamicAccessControl.GetDAC()
+    Dim DacService As NTFSManagerDataCom.DynamicAccessControl.GetDAC = New NTFSManagerDataCom.DynamicAccessControl.GetDAC()
     ''' <summary>
     ''' Public, so code outside this form can split or join entries on the same "#" character.
     ''' </summary>

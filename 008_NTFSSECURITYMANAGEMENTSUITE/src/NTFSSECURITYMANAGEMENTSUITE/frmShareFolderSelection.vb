@@ -691,7 +691,7 @@ Public Class frmShareFolderSelection
     ''---------------------------------------------------------------------------
     Private Sub CollectFolders(ByVal mColHosts As List(Of String), ByVal blnIsRefresh As Boolean)
 
-        Dim mobjEnumerator As NTFSAuditorManager.Enumerator
+        Dim mobjEnumerator As NTFSChangeAuditorAnalyser.Enumerator
         Dim LColDomainUserNamePwd As List(Of DomainUserNameandPasswordInfo)
         Dim arrReadArea As String() = Nothing
         Dim InTempCnt As Integer
@@ -703,7 +703,7 @@ Public Class frmShareFolderSelection
         LColDomainUserNamePwd = New List(Of DomainUserNameandPasswordInfo)
         StartupModule.GObj_DataHandler.GStr_Resource = "Reports"
         StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
-        mobjEnumerator = New NTFSAuditorManager.Enumerator
+        mobjEnumerator = New NTFSChangeAuditorAnalyser.Enumerator
         mobjEnumerator.GObj_DataHandler = StartupModule.GObj_DataHandler
 
         'Form Folder Collection

@@ -306,12 +306,12 @@ Public Class frmShareLoadDlg
 
 
     Private Sub CollectAllUserAndGroupAccounts(ByVal strServerName As String, ByVal strDomainName As String, ByVal blnIsDatabaseEnumeration As Boolean)
-        Dim objUserLookUp As NTFSAuditorManager.Enumerator
+        Dim objUserLookUp As NTFSChangeAuditorAnalyser.Enumerator
 
         Try
             GObj_DataHandler.GStr_Resource = "Reports"
             GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
-            objUserLookUp = New NTFSAuditorManager.Enumerator
+            objUserLookUp = New NTFSChangeAuditorAnalyser.Enumerator
             'Passing the data handler object
             objUserLookUp.GObj_DataHandler = GObj_DataHandler
             'Passing the connection manager object
@@ -522,14 +522,14 @@ Public Class frmShareLoadDlg
     End Sub
     Private Sub CollectAllPrincipalAccounts(ByVal strUser As String, ByVal blnIsDatabaseEnumeration As Boolean)
         Dim StringArray() As String = Nothing
-        Dim objUserLookUp As NTFSAuditorManager.Enumerator
+        Dim objUserLookUp As NTFSChangeAuditorAnalyser.Enumerator
 
         Dim i As Short = 0
         Try
 
             GObj_DataHandler.GStr_Resource = "Power Search"
             GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
-            objUserLookUp = New NTFSAuditorManager.Enumerator
+            objUserLookUp = New NTFSChangeAuditorAnalyser.Enumerator
             objUserLookUp.GObj_DataHandler = GObj_DataHandler
 
             i = 0
@@ -789,7 +789,7 @@ Public Class frmShareLoadDlg
     End Function
 
     Private Sub CollectShareFoldersWithDictionary(ByRef ServerName As List(Of String), ByVal blnIsDatabaseEnumeration As Boolean)
-        Dim objScanDriver As NTFSAuditorManager.Enumerator
+        Dim objScanDriver As NTFSChangeAuditorAnalyser.Enumerator
         Dim strIpServerNames() As String = Nothing
         Dim CredentialsList As New List(Of DomainUserNameandPasswordInfo)
         Dim i As Int32 = 0
@@ -797,7 +797,7 @@ Public Class frmShareLoadDlg
 
         GObj_DataHandler.GStr_Resource = "Reports"
         GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
-        objScanDriver = New NTFSAuditorManager.Enumerator
+        objScanDriver = New NTFSChangeAuditorAnalyser.Enumerator
         objScanDriver.GObj_DataHandler = GObj_DataHandler
         'Initalizing the array with length of entries of collection
         If ServerName IsNot Nothing Then

@@ -384,7 +384,7 @@ Partial Public Class frmShareSelection
 
     Private Sub CollectSharedFolders(ByVal ServerArrayList As List(Of String), blnIsRefresh As Boolean)
         Dim mResult As Windows.Forms.DialogResult
-        Dim mEnumerator As NTFSAuditorManager.Enumerator
+        Dim mEnumerator As NTFSChangeAuditorAnalyser.Enumerator
         Dim mScanArrayList As New List(Of DomainUserNameandPasswordInfo)
         Dim arrTemp As String() = Nothing
 
@@ -393,7 +393,7 @@ Partial Public Class frmShareSelection
         StartupModule.GObj_DataHandler.GStr_Resource = "Reports"
         StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
 
-        mEnumerator = New NTFSAuditorManager.Enumerator
+        mEnumerator = New NTFSChangeAuditorAnalyser.Enumerator
         mEnumerator.GObj_DataHandler = StartupModule.GObj_DataHandler
 
         If Not ServerArrayList Is Nothing Then

@@ -122,7 +122,7 @@ Partial Public Class frmShareSelection
 
     Private Sub EnumerateSharesForReport(ByVal UncPath As List(Of String), ByVal IsRefresh As Boolean)
 
-        Dim objconnectOU As NTFSAuditorManager.Enumerator
+        Dim objconnectOU As NTFSChangeAuditorAnalyser.Enumerator
 
         Dim objDomainUserNameandPasswordInfo As List(Of NTFSSecurityManagementSuiteCommon.DomainUserNameandPasswordInfo) = New List(Of NTFSSecurityManagementSuiteCommon.DomainUserNameandPasswordInfo)
 
@@ -132,7 +132,7 @@ Partial Public Class frmShareSelection
         ' handler.
         StartupModule.GObj_DataHandler.GStr_Resource = "Reports"
         StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
-        objconnectOU = New NTFSAuditorManager.Enumerator()
+        objconnectOU = New NTFSChangeAuditorAnalyser.Enumerator()
         objconnectOU.GObj_DataHandler = StartupModule.GObj_DataHandler
         If UncPath IsNot Nothing Then
 

@@ -465,7 +465,7 @@ ExitModule:
         Try
             StartupModule.GObj_DataHandler.GStr_Resource = "Reports"
             StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
-            Dim Obj_LR As New NTFSAuditorManager.Enumerator
+            Dim Obj_LR As New NTFSChangeAuditorAnalyser.Enumerator
             Obj_LR.GObj_DataHandler = StartupModule.GObj_DataHandler
             Obj_LR.ConnectionMGRObject = NTFSSecurityManagementSuiteCommon.mVariables.gobjConnectionMGR
             Obj_LR.PermissionsReportFolderNameWindowHandle = Handle.ToInt32
@@ -491,7 +491,7 @@ ExitModule:
     ''' </summary>
     Private Sub CollectDomUserNamesForBackEndEnumeration(ByVal strDomainName As String, ByVal ServerName As String, ByVal blnEnumerateDC As Boolean)
         Dim ctrI As Short
-        Dim Obj_LR As NTFSAuditorManager.Enumerator
+        Dim Obj_LR As NTFSChangeAuditorAnalyser.Enumerator
         Dim strAuthenticatedUser As String
         Dim strPassword As String
         Dim arrServer() As String = Nothing
@@ -501,7 +501,7 @@ ExitModule:
         Try
             StartupModule.GObj_DataHandler.GStr_Resource = "Power Search"
             StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
-            Obj_LR = New NTFSAuditorManager.Enumerator
+            Obj_LR = New NTFSChangeAuditorAnalyser.Enumerator
             Obj_LR.GObj_DataHandler = StartupModule.GObj_DataHandler
             ctrI = 0
             ' ReDim (ctrI + 1) gives two elements. Only index 0 is filled, and index 1 stays

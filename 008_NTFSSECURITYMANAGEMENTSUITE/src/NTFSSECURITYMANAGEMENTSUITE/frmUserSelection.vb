@@ -994,7 +994,7 @@ lblExit:
     Private Sub CollectAllWorkstationAccounts(ByVal strDomainName As String, ByVal ServerName As String, ByVal appendvalue As Boolean)
 
         Dim lngTrusteeCntr As Short
-        Dim objEnumerator As NTFSAuditorManager.Enumerator = Nothing
+        Dim objEnumerator As NTFSChangeAuditorAnalyser.Enumerator = Nothing
 
         Dim strUsrNames() As String = Nothing
         Dim strDomainNames() As String = Nothing
@@ -1003,7 +1003,7 @@ lblExit:
         Try
             ' GObj_DataHandler is shared, so this assignment changes its tab for every later user.
             GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
-            objEnumerator = New NTFSAuditorManager.Enumerator
+            objEnumerator = New NTFSChangeAuditorAnalyser.Enumerator
             objEnumerator.GObj_DataHandler = GObj_DataHandler
 
 
@@ -1171,7 +1171,7 @@ lblExit:
 
             GObj_DataHandler.GStr_Resource = "Reports"
             GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
-            Dim objEnumerator As New NTFSAuditorManager.Enumerator
+            Dim objEnumerator As New NTFSChangeAuditorAnalyser.Enumerator
             objEnumerator.GObj_DataHandler = GObj_DataHandler
             objEnumerator.ConnectionMGRObject = gobjConnectionMGR
             objEnumerator.PermissionsReportFolderNameWindowHandle = Me.Handle.ToInt32
