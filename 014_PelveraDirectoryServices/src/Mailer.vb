@@ -105,16 +105,16 @@ Public Class Mailer
     ''' vbCancel when the dialog was cancelled and 1 when sending failed.
     ''' </summary>
     Public Function ShowEmailDialog(ByVal strExportQuery As String, ByVal AuthenticationMode As mGlob.AuthenticationMode, ByVal strDataBaseName As String,
-                                    ByVal sqlServerName As String, ByVal sqluserName As String, ByVal sqluserPassword As String, ByVal IsHighlightNeeded As Boolean,
-                                    ByVal ItemstoHighlightwithColor As Dictionary(Of String, String), ByVal Columnkey As String, ByVal ItemstoHiglight As List(Of String),
-                                    ByVal PermissionstoHighlight As List(Of String), ByVal AccounttoHighlight As List(Of String), ByVal IsCompareACLs As Boolean,
-                                    ByVal ItemstoHighlightwithBackColor As Dictionary(Of String, String), ByVal ColumnName As String, ByVal Legends As String,
-                                    ByVal strLicenseType As String) As Integer
+                                    ByVal sqlServerName As String, ByVal sqluserName As String, ByVal sqluserPassword As String, Optional ByVal IsHighlightNeeded As Boolean = False,
+                                    Optional ByVal ItemstoHighlightwithColor As Dictionary(Of String, String) = Nothing, Optional ByVal Columnkey As String = "", Optional ByVal ItemstoHiglight As List(Of String) = Nothing,
+                                    Optional ByVal PermissionstoHighlight As List(Of String) = Nothing, Optional ByVal AccounttoHighlight As List(Of String) = Nothing, Optional ByVal IsCompareACLs As Boolean = False,
+                                    Optional ByVal ItemstoHighlightwithBackColor As Dictionary(Of String, String) = Nothing, Optional ByVal ColumnName As String = "", Optional ByVal Legends As String = "",
+                                    Optional ByVal licensingmode As String = "") As Integer
         Dim dlg As MailComposeForm = ComposeMail()
         If dlg Is Nothing Then Return vbCancel
         Return IIf(SendMailInScheduleMode(dlg.ToAddress, dlg.Subject, dlg.Body, dlg.ExportFormat, dlg.IsZip, strExportQuery, AuthenticationMode, strDataBaseName,
                                           sqlServerName, sqluserName, sqluserPassword, "", IsHighlightNeeded, ItemstoHighlightwithColor, Columnkey, ItemstoHiglight,
-                                          PermissionstoHighlight, AccounttoHighlight, IsCompareACLs, ItemstoHighlightwithBackColor, ColumnName, Legends, strLicenseType, True), 0, 1)
+                                          PermissionstoHighlight, AccounttoHighlight, IsCompareACLs, ItemstoHighlightwithBackColor, ColumnName, Legends, licensingmode, True), 0, 1)
     End Function
 
     ''' <summary>As ShowEmailDialog, for a report on the local database file.</summary>
