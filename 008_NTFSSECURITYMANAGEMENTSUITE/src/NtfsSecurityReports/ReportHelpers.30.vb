@@ -272,7 +272,7 @@ Partial Module ReportHelpers
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 intEmailResult = objmailer.ShowEmailDialogForMDB(strQuery, strDBFullPath, False, Nothing, "", Nothing, Nothing, Nothing, False, Nothing, "", "", Nothing, strEmailSettingsText)
             Else
-                intEmailResult = objmailer.ShowEmailDialog(strQuery, CType(ADConnectionManager.CurrentAuthMode, Pelvera.ReportServices.mGlob.AuthenticationMode), strDBFullPath, ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword, False, Nothing, "", Nothing, Nothing, Nothing, False, Nothing, "", "", strEmailSettingsText)
+                intEmailResult = objmailer.ShowEmailDialog(strQuery, CType(ADConnectionManager.CurrentAuthMode, mGlob.AuthenticationMode), strDBFullPath, ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword, False, Nothing, "", Nothing, Nothing, Nothing, False, Nothing, "", "", strEmailSettingsText)
             End If
             ' Mail settings are saved only when the dialog result is 0 or 2 and the mailer has a
             ' from address.

@@ -269,9 +269,9 @@ L1:
             End If
         End If
         ' If neither enumeration mode matches, only the root node, if any, is shown.
-        If ADConnectionManager.EnumerationMode = Common.OptionMode.NTOptionMode Then
+        If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
             PopulateDomainNodes(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
-        ElseIf ADConnectionManager.EnumerationMode = Common.OptionMode.ADOptionMode Then
+        ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
             ADConnectionManager.GetADDomainsEXWithSeperator(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
         End If
         If ABWithRoot Then
