@@ -120,6 +120,7 @@ Public Class PermissionManagerinfo
     Public Property IspermissionReport As Boolean
     Public Property IsSearchReport As Boolean
     Public Property IsDialogCancelled As Boolean
+    Public Property GroupsRequired As Boolean
     Public Property SourceFolderList As List(Of String) = New List(Of String)
     Public Property TargetFolderList As List(Of String) = New List(Of String)
 
