@@ -23,5 +23,15 @@ Namespace My.Resources
                 Return CType(ResourceManager.GetObject("ntfs_audit_021"), System.Drawing.Bitmap)
             End Get
         End Property
+        Friend ReadOnly Property refreshNew_1() As System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("refreshNew_1"), System.Drawing.Bitmap)
+            End Get
+        End Property
+        Friend ReadOnly Property export_report() As System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("export_report"), System.Drawing.Bitmap)
+            End Get
+        End Property
     End Module
 End Namespace

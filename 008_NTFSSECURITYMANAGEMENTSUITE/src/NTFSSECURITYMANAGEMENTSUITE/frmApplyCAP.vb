@@ -103,6 +103,13 @@ Partial Public Class frmApplyCAP
     Public Property SearchReportName As String = String.Empty
     Public Property TempReportName As String = String.Empty
     Public Property IsInputFromProgram As Boolean
+    ''' <summary>The selection the main window hands in and reads back once the dialog closes.</summary>
+    Public WriteOnly Property ManagerSelectionInfoObject() As NTFSSecurityManagementSuiteCommon.PermissionManagerinfo
+        Set(ByVal value As NTFSSecurityManagementSuiteCommon.PermissionManagerinfo)
+            _permissionManagerInfo = value
+        End Set
+    End Property
+    Public Property IsInputFromActionPane As Boolean
     ''' <summary>
     ''' This stays Nothing until it is assigned.
     ''' </summary>
