@@ -154,6 +154,27 @@ Namespace NTFSSuiteDomainScanner
         IsDirty = blnIsDirty
     End Sub
 
+    ''' <summary>The buttons and flags the profile manager opens with.</summary>
+    Public Property ProfileDialogButtons As mVariables.ScanProfileDialogStyleEnum
+    Public Property Flags As Integer
+
+    ''' <summary>
+    ''' Opens the profile manager on this object. Apply keeps the picked profile (ApplyProfile) and
+    ''' its name comes back in varProfileInfo.
+    ''' </summary>
+    Public Function ShowProfileMgrDialog(ByRef varProfileInfo As Object) As mVariables.ScanProfileDialogResultEnum
+        Dim dlg As New ComputerBrowser.ProfileManagerForm
+        DialogResult = mVariables.ScanProfileDialogResultEnum.spDialogResultCancel
+        dlg.ProfileObject = Me
+        dlg.DialogStyle = ProfileDialogButtons
+        dlg.Flags = Flags
+        dlg.AppPath = mAppPath
+        dlg.ErrorLogFileName = mErrorLogFileName
+        dlg.ShowDialog()
+        If DialogResult = mVariables.ScanProfileDialogResultEnum.spDialogResultApply Then varProfileInfo = mAppliedProfileName
+        Return DialogResult
+    End Function
+
     Public Function GetProfileName(ByRef strProfileName As String) As Boolean
         strProfileName = mAppliedProfileName
         Return Not String.IsNullOrEmpty(mAppliedProfileName)
