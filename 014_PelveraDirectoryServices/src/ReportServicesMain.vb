@@ -12,12 +12,16 @@ Namespace Global.Pelvera.ReportServices
     Public Class Main
         Inherits ScheduleExporter
 
+        ''' <summary>True when the report goes to SQL Server (format "SQL") rather than to a file.</summary>
+        Public ReadOnly Property IsSQLFormatSelected As Boolean
+
         Public Sub New(ByVal strProductLongName As String, ByVal strProductShortName As String, ByVal strProductVersion As String, ByVal strExportFolder As String,
                        ByVal strErrorLogFileName As String, ByVal IsEval As Boolean, ByVal strReportName As String, ByVal strGeneratedOn As String,
                        ByRef objExport As Object, ByVal ReportHeaders As Object, ByVal EvalCount As Long, ByVal strExportFormat As String,
                        ByVal SQLExportMode As Integer, ByVal ColumnCount As Integer, ByVal strLicenseType As String, ByVal IsScheduled As Boolean)
             MyBase.New(strProductLongName, strProductShortName, strProductVersion, strExportFolder, strErrorLogFileName, IsEval, strReportName, strGeneratedOn,
                        strExportFormat, objExport, TryCast(ReportHeaders, Dictionary(Of String, String)), EvalCount, ColumnCount, strLicenseType)
+            IsSQLFormatSelected = (UCase(strExportFormat) = "SQL")
         End Sub
 
         Public Sub ExportReportsInteractivewithMDB(ByRef objExport As Object, ByVal strMDBFileName As String, ByVal strExportQuery As String,
