@@ -212,7 +212,7 @@ Partial Friend Class frmEnterpriseWithShares
             If ScanOptionRadio.Checked = True Then
                 ' Local browsing disables the scan-profile options and adding domains; directory
                 ' mode enables them again.
-                ADConnectionManager.EnumerationMode = EnumerationMode.Local
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
                 ScanNoneCheck.Enabled = False
                 ScanSelectedCheck.Enabled = False
                 ScanAllCheck.Enabled = False
@@ -222,7 +222,7 @@ Partial Friend Class frmEnterpriseWithShares
                 ScanSelectedCheck.Enabled = True
                 ScanAllCheck.Enabled = True
                 ApplyButton.Enabled = True
-                ADConnectionManager.EnumerationMode = EnumerationMode.AD
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration
             End If
 
             ReportHelpers.FillTreeWithDomainsEXWithSeperator(tvwEnterprise, gobjReportInfo.LoadOnlyDomain, False, "unchecked", False)
@@ -247,7 +247,7 @@ Partial Friend Class frmEnterpriseWithShares
             objConnection.lblDomainName.Text = "Enter Domain Name: "
             objConnection.lblDomainName.Location = New System.Drawing.Point(25, 64)
 
-            objConnection.OperationMode = OperationMode.NewConnection
+            objConnection.OperationMode = 0
             ' Existing connections are reloaded into the settings grid only on OK, but the tree is
             ' refilled whether the dialog was accepted or cancelled.
             If objConnection.ShowDialog() = Windows.Forms.DialogResult.OK Then

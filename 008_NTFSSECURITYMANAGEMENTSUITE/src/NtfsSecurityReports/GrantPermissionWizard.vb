@@ -235,6 +235,9 @@ Partial Friend Class GrantPermissionWizard
     Public Property IsInputFromActionPane As Boolean
     Public Property IsSearchLoaded As Boolean
     Public Property SearchReportName As String = String.Empty
+    ''' <summary>The scheduled task the wizard edits (ScheduledTasksForm sets both).</summary>
+    Public Property ScheduleTaskName As String = String.Empty
+    Public Property blnEditSchedule As Boolean
     Private _searchInfo As SearchInfo
     Private _isSearching As Boolean
     Private _searchText As String
