@@ -53,7 +53,7 @@ Partial Public Class frmRevokeCAP
         End If
     End Sub
 
-    Private Sub AddShareClick(ByVal Sender As System.Object, ByVal E As System.EventArgs) Handles AddButton2.Click
+    Private Sub AddShareClick(ByVal Sender As System.Object, ByVal E As System.EventArgs) Handles RefreshButton.Click
         Dim blnLimitReached As Boolean
         On Error GoTo ErrHand
         Dim strError As String = String.Empty
@@ -507,7 +507,7 @@ ErrHand:
         lvRevokePermissions.ClearSelection()
     End Sub
 
-    Private Sub SelectSharesFromEnterprise(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddFromButton.Click
+    Private Sub SelectSharesFromEnterprise(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ViewButton.Click
         On Error Resume Next
 
         Dim blnAccessPath As Boolean

@@ -275,7 +275,7 @@ Partial Public Class frmRevokeCAP
         End With
     End Sub
 
-    Private Sub ShowSharedFolderTip(sender As System.Object, e As System.EventArgs) Handles AddTargetFolderInfoButton.Click
+    Private Sub ShowSharedFolderTip(sender As System.Object, e As System.EventArgs) Handles PrintButton.Click
         ShowTooltip("Add target shared folder/file UNC path to the list" & vbCrLf &
                                                                 "The share UNC path " & vbCrLf &
                                                                 " should be in the format '\\ComputerName\SharedFolder'" & vbCrLf & vbCrLf &
@@ -285,14 +285,14 @@ Partial Public Class frmRevokeCAP
 
     End Sub
 
-    Private Sub ShowProfileTip(sender As System.Object, e As System.EventArgs) Handles ShareProfileInfoButton.Click
+    Private Sub ShowProfileTip(sender As System.Object, e As System.EventArgs) Handles BrowseButton.Click
 
         ' DomainComboBox is passed as both arguments of the helper.
         ReportHelpers.ShowTipForUserProfile(NextToolTip, DomainComboBox, DomainComboBox)
 
     End Sub
 
-    Private Sub ShowImportListTip(sender As System.Object, e As System.EventArgs) Handles ImportInfoButton.Click
+    Private Sub ShowImportListTip(sender As System.Object, e As System.EventArgs) Handles RemoveButton.Click
         ShowTooltip("The file should contain the UNC sharepath" & vbCrLf &
                                                               "in the format '\\ComputerName\SharedFolder' with each entry in a separate line." & vbCrLf & vbCrLf &
                                                               "Example. " & vbCrLf &
@@ -301,15 +301,15 @@ Partial Public Class frmRevokeCAP
     End Sub
 
 
-    Private Sub ShowRevokeCapTip(sender As System.Object, e As System.EventArgs) Handles RevokeAllButton.Click
+    Private Sub ShowRevokeCapTip(sender As System.Object, e As System.EventArgs) Handles SelectAllButton.Click
         ShowTooltip("This option is useful to remove a central access policy from the selected share(s)/folder(s).", ManualRadioButton, "Revoke CAP", ToolTipIcon.Info)
     End Sub
 
-    Private Sub ShowRevokeSpecificTip(sender As System.Object, e As System.EventArgs) Handles RevokeSelectedButton.Click
+    Private Sub ShowRevokeSpecificTip(sender As System.Object, e As System.EventArgs) Handles EditButton.Click
         ShowTooltip("In this option, you can remove a specific central access policy from the selected share(s)/folder(s).", ModeRadioButton, "Revoke CAP", ToolTipIcon.Info)
     End Sub
 
-    Private Sub GenerateCapReport(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportCapButton.Click
+    Private Sub GenerateCapReport(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CopyButton.Click
 
         Dim frmResult As frmManagerReport = Nothing
         Dim objPermissionAnalyser As NTFSManagerAnalyser.PermissionAnalyser = Nothing
