@@ -337,11 +337,11 @@ ErrorHandler:
 #Region "NOte : These routine(s) are not called from any where in CSS application"
     ' ######################## Function GetComputerDomainName #####################
     Public Function GetComputerDomainName(ByVal strComputerName As String,
-      ByVal strUserName As String, ByVal strPassword As String,
-      ByVal blnShowConnectAsDlg As Boolean,
-      ByVal lngHandletoWindow As Integer,
-      ByRef strNetbiosDomainName As String, ByRef strNetbiosComputerName As String,
-      ByRef varErrorInfo As Object) As Boolean
+      Optional ByVal strUserName As String = "", Optional ByVal strPassword As String = "",
+      Optional ByVal blnShowConnectAsDlg As Boolean = False,
+      Optional ByVal lngHandletoWindow As Integer = 0,
+      Optional ByRef strNetbiosDomainName As String = "", Optional ByRef strNetbiosComputerName As String = "",
+      Optional ByRef varErrorInfo As Object = Nothing) As Boolean
 
         ' Enhancement DataMiSudS 14
         On Error GoTo ErrorHandler
