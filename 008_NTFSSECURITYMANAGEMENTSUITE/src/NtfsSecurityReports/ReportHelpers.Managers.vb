@@ -48,5 +48,10 @@ L1:
         Resume L0
     End Function
 
+    ''' <summary>Lets the tree show each node's ToolTipText on hover.</summary>
+    Public Sub EnableTreeviewTooltips(ByVal objTreeView As TreeView)
+        objTreeView.ShowNodeToolTips = True
+    End Sub
+
 End Module
 End Namespace
