@@ -42,7 +42,7 @@ Public Class PermissionManagerinfo
     ' IsErrorFreeStatus and ErrorDescription come back with the outcome.
     Public Property SharedFolderList As List(Of String) = New List(Of String)
     Public Property SharedFolder As String = String.Empty
-    Public Property SharedFolderCounter As String = String.Empty
+    Public Property SharedFolderCounter As Integer
     Public Property SourceFolderName As String = String.Empty
     Public Property SelectedAccounts As List(Of String) = New List(Of String)
     Public Property SelectedReplaceAccounts As List(Of String) = New List(Of String)
