@@ -12,10 +12,11 @@ Public Class frmStatusDialogManager
         RaiseEvent OnCancelClicked()
     End Sub
     ''' <summary>
-    ''' Activated fires each time the dialog regains focus, so mm_ProgressDialogLoaded limits the
-    ''' collection callback to one run after Load.
+    ''' Activated fires each time the dialog regains focus, and Shown once where the dialog never
+    ''' gets the focus (no window manager), so mm_ProgressDialogLoaded limits the collection
+    ''' callback to one run after Load.
     ''' </summary>
-    Private Sub frmProgressDialog_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+    Private Sub frmProgressDialog_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated, Me.Shown
         Dim ls_MethodToRun As String
         Dim my_form As New System.Windows.Forms.Form
         Try

@@ -30,10 +30,9 @@ Public Class FrmPermission
     Private _errorList As Dictionary(Of String, Boolean)
 
     ''' <summary>
-    ''' Activated fires each time the form regains focus, so StartCollect is reached on every
-    ''' activation and not only the first.
+    ''' Shown fires once, when the form is first displayed, so the job starts once.
     ''' </summary>
-    Private Sub frmPermission_Activated(sender As Object, e As EventArgs) Handles Me.Activated
+    Private Sub frmPermission_Activated(sender As Object, e As EventArgs) Handles Me.Shown
         StartCollect()
     End Sub
 
