@@ -1,0 +1,156 @@
+Option Strict Off
+
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports NTFSManagerAnalyser
+Imports NTFSManagerDataCom
+Imports NTFSSecurityManagementSuiteCommon
+Imports Xunit
+
+' The permission manager (019 PermissionAnalyser.Collect into 020 PermissionManager) and the share
+' permission evaluator (011), through their own code. NTFS ACLs and WMI are absent here, so each job
+' is followed to the point where it reads the file system's security and fails there.
+Public Class ManagerTests
+
+    Private ReadOnly mDataFolder As String
+    Private ReadOnly mShare As String
+
+    Public Sub New()
+        Dim strRoot As String = Path.Combine(Path.GetTempPath(), "ManagerTests-" & Guid.NewGuid().ToString("N"))
+        mDataFolder = Path.Combine(strRoot, "Pelvera NTFS Security Management Suite")
+        Directory.CreateDirectory(mDataFolder)
+        mGlob.CommonAppDataPath = strRoot
+        mGlob.CommonApplicationPath = Nothing
+        ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = mDataFolder
+        ProductConfiguration.ConfigurationManager.Serialize()
+        mShare = Path.Combine(strRoot, "Share")
+        Directory.CreateDirectory(Path.Combine(mShare, "Sub"))
+    End Sub
+
+    ' Runs the named job as the wizards do and hands back the manager it filled.
+    Private Shared Function Collect(ByVal strTask As String, ByVal objInfo As PermissionManagerinfo) As PermissionManager
+        Dim objAnalyser As New PermissionAnalyser
+        objAnalyser.BRSelectionInfoObject = objInfo
+        objAnalyser.Collect(strTask)
+        Return CType(GetType(PermissionAnalyser).GetField("objNTFSPermissionManager", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(objAnalyser), PermissionManager)
+    End Function
+
+    Private Function Selection() As PermissionManagerinfo
+        Return New PermissionManagerinfo With {
+            .SharedFolderList = New List(Of String) From {mShare},
+            .SelectedAccounts = New List(Of String) From {"Everyone"},
+            .ApplyPermissions = New List(Of String) From {"Modify"},
+            .SelectedAceTypes = "Allow", .SelectedApplyonto = "This folder, subfolders and files"}
+    End Function
+
+    <Fact>
+    Public Sub Grant_HandsTheSelectionToTheManagerAndStopsAtTheAcl()
+        Dim objInfo As PermissionManagerinfo = Selection()
+        objInfo.AddwithExistAccPermissions = True
+        Dim objManager As PermissionManager = Collect("GrantRules", objInfo)
+
+        Assert.Equal(New List(Of String) From {mShare}, objManager.SharedFolderList)
+        Assert.Equal(New List(Of String) From {"Everyone"}, objManager.SelectedAccounts)
+        Assert.True(objManager.IsGrantActive)
+        Assert.Equal("This folder, subfolders and files", objManager.SelectedApplyonto)
+        Assert.False(objInfo.IsErrorFreeStatus)
+        Assert.Contains("Operation is not supported on this platform.", objInfo.ErrorDescription)
+    End Sub
+
+    <Fact>
+    Public Sub Revoke_MissingPathIsReportedAndTheRestRuns()
+        Dim objInfo As PermissionManagerinfo = Selection()
+        Dim strMissing As String = Path.Combine(mShare, "Gone")
+        objInfo.SharedFolderList = New List(Of String) From {strMissing}
+        objInfo.RemoveAllAccount = True
+        objInfo.ApplySubDirs = True
+        Dim objManager As PermissionManager = Collect("RevokeRules", objInfo)
+
+        Assert.Equal(New List(Of String) From {strMissing}, objManager.SharedFolderList)
+        Assert.False(objInfo.IsErrorFreeStatus)
+        Assert.Contains(strMissing & " not found", objInfo.ErrorDescription)
+    End Sub
+
+    <Fact>
+    Public Sub Revoke_SelectedAccountsOverTheSubfoldersReadEachFolder()
+        Dim objInfo As PermissionManagerinfo = Selection()
+        objInfo.RemoveoptionselectedAccount = True
+        objInfo.RemoveallPermissionsEntry = True
+        objInfo.ApplySubDirs = True
+        objInfo.ApplySubFiles = True
+        File.WriteAllText(Path.Combine(mShare, "Sub", "a.txt"), "a")
+        Dim objManager As PermissionManager = Collect("RevokeRules", objInfo)
+
+        Assert.Equal(New List(Of String) From {"Everyone"}, objManager.SelectedAccounts)
+        Assert.False(objInfo.IsErrorFreeStatus)
+        Assert.DoesNotContain(objInfo.ErrorDescription, Function(s) s.EndsWith(" not found"))
+        ' The walk reached the file below the subfolder and read its security there.
+        Assert.Contains("RemoveselectedfileAccountwithoutpermissionSelection", File.ReadAllText(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)))
+    End Sub
+
+    <Fact>
+    Public Sub CopyAccount_EmptyAccountListTouchesNoAccount()
+        Dim objInfo As PermissionManagerinfo = Selection()
+        objInfo.SelectedAccounts = New List(Of String)
+        objInfo.SelectedReplaceAccounts = New List(Of String)
+        Dim objManager As PermissionManager = Collect("CopyAccountRules", objInfo)
+
+        Assert.Empty(objManager.SelectedReplaceAccounts)
+        Assert.DoesNotContain(objInfo.ErrorDescription, Function(s) s.Contains("Unable to replace"))
+    End Sub
+
+    <Fact>
+    Public Sub CentralAccessPolicy_ApplyIsRecordedAsNotSet()
+        Dim objInfo As PermissionManagerinfo = Selection()
+        objInfo.PolicyName = "Finance Policy"
+        Dim objManager As PermissionManager = Collect("ApplyCAP", objInfo)
+
+        Assert.Equal("Finance Policy", objManager.PolicyName)
+        Assert.False(objInfo.IsErrorFreeStatus)
+    End Sub
+
+    ' The job file 008 writes for the evaluator, as 015's DataHandler creates it.
+    Private Sub WriteShareJob(ByVal strAction As String)
+        Dim strFile As String = mGlob.CurrentPath("SharePermissionManager.dat", True)
+        Dim objCat As Object = CreateObject("ADOX.Catalog")
+        objCat.Create("Provider=Microsoft.Jet.OLEDB.4.0;Data Source =" & strFile)
+        Dim cn As Object = CreateObject("ADODB.Connection")
+        Assert.True(mGlob.OpenConnection(cn, strFile))
+        cn.Execute("Create table [tblSelectedShare] ([Share Path] Memo,[Server Name] Text(255),[Share Name] Text (255),[Maximum Users] Integer,[Action Performed] Memo,[Domain Name] Text(255), [User Name] Text(255))")
+        cn.Execute("Create table [tblAccountsList] ([Task Name] Memo, [Domain Name] TEXT(255),[Server Name] TEXT(255),[Share Name] Memo,[Share Path] Memo, [Account Name] Memo,[Permissions] Memo,[Access Type] Text(50),[Share Local Path] Memo ,[SID] Text(255))")
+        cn.Execute("Create table [tblAddedAccountsList] ([Task Name] Memo, [Domain Name] TEXT(255),[Server Name] TEXT(255),[Share Name] Memo,[Share Path] Memo, [Account Name] Memo,[Permissions] Memo,[Access Type] Text(50),[Share Local Path] Memo, [SID] Text(255))")
+        cn.Execute("Insert into [tblSelectedShare] values ('\\127.0.0.1\Data', '127.0.0.1', 'Data', 10, '" & strAction & "', 'WORKGROUP', '')")
+        cn.Execute("Insert into [tblAddedAccountsList] values ('', 'WORKGROUP', '127.0.0.1', 'Data', '\\127.0.0.1\Data', 'Everyone', 'Read', 'Allow', 'D:\Data', 'S-1-1-0')")
+        mGlob.CloseConnection(cn)
+    End Sub
+
+    <Fact>
+    Public Sub Evaluator_ReadsTheSharesAndActionOfTheJob()
+        WriteShareJob("Add New Accounts")
+        ' SharePermissionDatabase is a Friend module of the evaluator program.
+        Dim objArgs As Object() = {New List(Of ACE_Information), Nothing}
+        GetType(NTFS_Permission_Evaluator.FrmPermission).Assembly.GetType("NtfsShareEvaluator.SharePermissionDatabase").GetMethod("ReadSpecifiedSharesFromDB").Invoke(Nothing, objArgs)
+        Dim lstShares As List(Of ACE_Information) = CType(objArgs(0), List(Of ACE_Information))
+
+        Assert.Equal("Add New Accounts", objArgs(1))
+        Dim objShare As ACE_Information = Assert.Single(lstShares)
+        Assert.Equal("\\127.0.0.1\Data", objShare.SharePath)
+        Assert.Equal("Data", objShare.ShareName)
+        Assert.Equal(10, objShare.Maximumusers)
+    End Sub
+
+    <Fact>
+    Public Sub Evaluator_RunsTheJobToTheShareCallAndLogsTheOutcome()
+        WriteShareJob("Add New Accounts")
+        Application.Run(New NTFS_Permission_Evaluator.FrmPermission)
+
+        Dim strLog As String = File.ReadAllText(mGlob.CurrentPath("Activitylog.log", True))
+        Assert.Contains("\\127.0.0.1\Data", strLog)
+        Assert.Contains("Add new accounts to the share(s) with the above access permissions", strLog)
+        Assert.Contains("Task Status:", strLog)
+        ' The share's new descriptor goes out through WMI (Win32_Share.SetShareInfo), absent here.
+        Assert.Contains("NTFS Share Evaluator-AddNewAccounts", File.ReadAllText(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)))
+    End Sub
+
+End Class
