@@ -5,7 +5,7 @@ Imports DatabaseHelpers
 
 Namespace My
 
-    Partial Friend Class UninstallWizardApplication
+    Partial Friend Class MyApplication
         Inherits Global.Microsoft.VisualBasic.ApplicationServices.WindowsFormsApplicationBase
 
         Private m_objErrorLogWriter As IErrorLogWriter
