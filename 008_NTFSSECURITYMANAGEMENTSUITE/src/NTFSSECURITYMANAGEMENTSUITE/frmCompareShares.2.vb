@@ -65,7 +65,7 @@ Partial Public Class frmCompareShares
     ''' input option and profile name. Errors are logged rather than raised, so the caller is not
     ''' told of a failure, and reports handled before the error keep their new rows.
     ''' </summary>
-    Private Sub ApplyScanProfileToSelectedReports(ByRef poTreeview As Object, ByRef iOption As AppConstants.HostInputSource, ByRef strScanProfileName As String, ByRef lResultant As AppConstants.ComputerListType)
+    Private Sub ApplyScanProfileToSelectedReports(ByRef poTreeview As Object, ByRef iOption As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum, ByRef strScanProfileName As String, ByRef lResultant As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum)
 
         On Error GoTo ERR_Handler
         Dim cRecordset = Nothing
@@ -88,7 +88,7 @@ Partial Public Class frmCompareShares
                 'find the reporttype given 
                 strReportType = strReportInstanceName
                 'Remove the deferred portion
-                cConn.Execute("Delete from tblSchedules where [STab] = " & ReportHelpers.Quotes(strReportType), , CShort(128))
+                cConn.Execute("Delete from tblSchedules where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportType), , CShort(128))
 
                 ReportHelpers.SetReportHostInputOption(strReportType, Nothing, True, iOption, strScanProfileName, lResultant)
 
@@ -160,7 +160,7 @@ ERR_Handler:
 
         For i = 0 To pobjNodeObject.Nodes.Count - 1
             If pobjNodeObject.Nodes(i).text = "Domains-Trust" Then
-                MsgBox("A Scan Profile cannot be applied to " & ReportHelpers.Quotes(pobjNodeObject.Nodes(i).Text) & " report.", MsgBoxStyle.Information, GStr_MsgCap)
+                MsgBox("A Scan Profile cannot be applied to " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(pobjNodeObject.Nodes(i).Text) & " report.", MsgBoxStyle.Information, GStr_MsgCap)
                 blRet = False
             End If
         Next
@@ -209,7 +209,7 @@ ERR_Handler:
             If cboScanProfiles.SelectedIndex >= 0 Then
                 If (VB6.GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1) Then
                     strProfileName = VB6.GetItemString(cboScanProfiles, cboScanProfiles.SelectedIndex)
-                    ReportHelpers.InvokeScanProfileDialog(cboScanProfiles, strProfileName, AppConstants.DispositionMode.spDispositionEditExisting, strProfileFullName, 1)
+                    ReportHelpers.InvokeScanProfileDialog(cboScanProfiles, strProfileName, NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileCreationDispositionEnum.spDispositionEditExisting, strProfileFullName, 1)
                 End If
             End If
         End If
@@ -240,7 +240,7 @@ ERR_Handler:
             End If
         End If
 
-        ReportHelpers.InvokeScanProfileDialog(cboScanProfiles, strProfileName, AppConstants.DispositionMode.spDispositionCreateNew, strProfileFullName, 1)
+        ReportHelpers.InvokeScanProfileDialog(cboScanProfiles, strProfileName, NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileCreationDispositionEnum.spDispositionCreateNew, strProfileFullName, 1)
 
     End Sub
 #End Region

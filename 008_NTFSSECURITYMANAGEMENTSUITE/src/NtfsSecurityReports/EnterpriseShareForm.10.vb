@@ -4,7 +4,7 @@ Imports NTFSSecurityManagementSuiteCommon
 Imports NTFSSuiteDomainScanner
 
 Namespace NtfsSecurityReports
-Partial Friend Class EnterpriseShareForm
+Partial Friend Class frmEnterpriseWithShares
     Inherits System.Windows.Forms.Form
 
     Private Sub OnEnterpriseNodeMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles ReportTreeView.NodeMouseClick
@@ -96,15 +96,15 @@ Partial Friend Class EnterpriseShareForm
                     If oCurrentNode.Tag = "profilename" Then
                         For Each subnode As TreeNode In oCurrentNode.Nodes
                             For Each subnode2 As TreeNode In subnode.Nodes
-                                ReportHelpers.GetComputerDomainName(subnode2.Name, Nothing, Nothing, True, CInt(Me.Handle.ToInt32), "", "", Nothing)
+                                NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(subnode2.Name, Nothing, Nothing, True, CInt(Me.Handle.ToInt32), "", "", Nothing)
                             Next
                         Next
                     ElseIf oCurrentNode.Tag = "domainname" Then
                         For Each subnode As TreeNode In oCurrentNode.Nodes
-                            ReportHelpers.GetComputerDomainName(subnode.Name, Nothing, Nothing, True, CInt(Me.Handle.ToInt32), "", "", Nothing)
+                            NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(subnode.Name, Nothing, Nothing, True, CInt(Me.Handle.ToInt32), "", "", Nothing)
                         Next
                     Else
-                        ReportHelpers.GetComputerDomainName(oCurrentNode.Name, Nothing, Nothing, True, CInt(Me.Handle.ToInt32), "", "", Nothing)
+                        NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(oCurrentNode.Name, Nothing, Nothing, True, CInt(Me.Handle.ToInt32), "", "", Nothing)
                     End If
                 End If
                 ' A scan-profile server uses its direct parent for the path, not the grandparent,
@@ -118,7 +118,7 @@ Partial Friend Class EnterpriseShareForm
                         System.Windows.Forms.Application.DoEvents()
                         My.Forms.MainForm.msg.Text = ""
                     Else
-                        ReportHelpers.GetComputerDomainName(oCurrentNode.Name, Nothing, Nothing, True, CInt(Me.Handle.ToInt32), "", "", Nothing)
+                        NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(oCurrentNode.Name, Nothing, Nothing, True, CInt(Me.Handle.ToInt32), "", "", Nothing)
                     End If
                 End If
             End If
@@ -262,7 +262,7 @@ Partial Friend Class EnterpriseShareForm
         End Try
     End Sub
 
-    Private Sub OnRefreshClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles RefreshButton.Click
+    Private Sub OnRefreshClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles CloseButton.Click
         Try
             tvwEnterprise.Nodes.Clear()
             ' Refresh always loads every domain and uses the "computers" image key, unlike the

@@ -15,13 +15,13 @@ Imports NTFSSecurityManagementSuiteCommon.CustomizedReports
 
 
 Namespace NtfsSecurityReports
-Partial Friend Class EnterpriseShareForm
+Partial Friend Class frmEnterpriseWithShares
     Inherits System.Windows.Forms.Form
 
 #Region " Windows Form Designer generated code "
 
 #End Region
-    Private Sub SaveScheduleRecords(ByRef reportNodes As Object, ByRef serverNodes As Object, ByRef useHostInput As Boolean, ByRef hostSource As AppConstants.HostInputSource, Optional ByVal hostInputValue As String = "", Optional ByVal listType As AppConstants.ComputerListType = AppConstants.ComputerListType.spTypeUnknown)
+    Private Sub SaveScheduleRecords(ByRef reportNodes As Object, ByRef serverNodes As Object, ByRef useHostInput As Boolean, ByRef hostSource As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum, Optional ByVal hostInputValue As String = "", Optional ByVal listType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown)
         Dim bProcess As Boolean
         Dim bConnOpen As Boolean = False
         Dim i As Short, j As Short
@@ -37,10 +37,10 @@ Partial Friend Class EnterpriseShareForm
 
         ' sCurTName is set only for SQL Server, so on Access the table name has no resource
         ' prefix. With any other engine the connection is never opened and nothing is saved.
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mADConnectionMGR.DBEngine.MSAccess Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             retRS = CreateObject("ADODB.Connection")
             bConnOpen = ReportHelpers.OpenConnection(retRS, GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mADConnectionMGR.DBEngine.MSSqlServer Then
+        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             bConnOpen = ReportHelpers.OpenDBConnectionEx(retRS, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             sCurTName = GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
@@ -55,18 +55,18 @@ Partial Friend Class EnterpriseShareForm
                     ' Old rows for this tab are deleted only when the tab is processed. A skipped
                     ' trust tab keeps its earlier schedule, and no new rows are added for it
                     ' below. 128 is ADO's adExecuteNoRecords, so the delete returns no recordset.
-                    retRS.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & sCurTName & "tblSchedules] where [STab] = " & ReportHelpers.Quotes(sTab), , CShort(128))
+                    retRS.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & sCurTName & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTab), , CShort(128))
                 End If
                 ' The host input option is saved for every tab, including a trust tab that was
                 ' skipped above.
                 Call ReportHelpers.SaveReportHostInputOption(sTab, Nothing, True, hostSource, hostInputValue, listType)
 
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mADConnectionMGR.DBEngine.MSAccess Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objSrcRs = CreateObject("ADODB.Recordset")
                     ' "where 1=2" matches no rows. It opens an empty recordset with the table's
                     ' columns, so AddNew can append without reading existing schedules.
                     bRsOpen = ReportHelpers.OpenRecordSet(objSrcRs, "Select * from tblSchedules where 1=2", retRS, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mADConnectionMGR.DBEngine.MSSqlServer Then
+                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     bRsOpen = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(retRS, objSrcRs, "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & sCurTName & "tblSchedules] where 1=2")
                 End If
                 If bRsOpen Then
@@ -83,7 +83,7 @@ Partial Friend Class EnterpriseShareForm
                         If (bProcess = True) Then
                             ' Empty names and the "No Servers/Workstations found" placeholder node
                             ' are skipped. The placeholder match ignores case.
-                            If (Not ReportHelpers.ISEmpty(sSrcName)) And (sSrcName.ToLower <> "No Servers/Workstations found".ToLower) Then
+                            If (Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(sSrcName)) And (sSrcName.ToLower <> "No Servers/Workstations found".ToLower) Then
                                 objSrcRs.AddNew()
                                 If (useHostInput = True) Then
                                     objSrcRs("Src Name") = sSrcName
@@ -105,14 +105,14 @@ Partial Friend Class EnterpriseShareForm
                     Next
                     ' A new recordset is opened and closed for each report tab. The connection
                     ' stays open until all tabs are written.
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mADConnectionMGR.DBEngine.MSAccess Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(objSrcRs, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(objSrcRs)
                     End If
                 End If
             Next
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mADConnectionMGR.DBEngine.MSAccess Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(retRS)
             Else
                 ReportHelpers.CloseDBConnectionEx(retRS)
@@ -123,7 +123,7 @@ Partial Friend Class EnterpriseShareForm
     ''' This works like SaveScheduleRecords, but without the trust check. It writes each server
     ''' node's Name unchanged as the source name.
     ''' </summary>
-    Private Sub SaveScheduleRecordsFromNodes(ByRef reportNodes As Object, ByRef serverNodes As Object, ByRef useHostInput As Boolean, ByRef hostSource As AppConstants.HostInputSource, Optional ByVal hostInputValue As String = "", Optional ByVal listType As AppConstants.ComputerListType = AppConstants.ComputerListType.spTypeUnknown)
+    Private Sub SaveScheduleRecordsFromNodes(ByRef reportNodes As Object, ByRef serverNodes As Object, ByRef useHostInput As Boolean, ByRef hostSource As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum, Optional ByVal hostInputValue As String = "", Optional ByVal listType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown)
         Dim bConnOpen As Boolean = False
         Dim i As Short, j As Short
         Dim retRS As Object = Nothing
@@ -131,29 +131,29 @@ Partial Friend Class EnterpriseShareForm
         Dim bRsOpen As Boolean = False
         Dim sTab As String, sNodeName As String
         Dim sCurTName As String = String.Empty
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mADConnectionMGR.DBEngine.MSAccess Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             retRS = CreateObject("ADODB.Connection")
             bConnOpen = ReportHelpers.OpenConnection(retRS, GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mADConnectionMGR.DBEngine.MSSqlServer Then
+        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             bConnOpen = ReportHelpers.OpenDBConnectionEx(retRS, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             sCurTName = GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
         If bConnOpen Then
             For i = 0 To CShort(reportNodes.Nodes.Count - 1)
                 sTab = CStr(reportNodes.Nodes(i).Name)
-                retRS.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & sCurTName & "tblSchedules] where [STab] = " & ReportHelpers.Quotes(sTab), , CShort(128))
+                retRS.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & sCurTName & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTab), , CShort(128))
                 Call ReportHelpers.SaveReportHostInputOption(sTab, Nothing, True, hostSource, hostInputValue, listType)
 
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mADConnectionMGR.DBEngine.MSAccess Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objSrcRs = CreateObject("ADODB.Recordset")
                     bRsOpen = ReportHelpers.OpenRecordSet(objSrcRs, "Select * from tblSchedules where 1=2", retRS, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mADConnectionMGR.DBEngine.MSSqlServer Then
+                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     bRsOpen = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(retRS, objSrcRs, "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & sCurTName & "tblSchedules] where 1=2")
                 End If
                 If bRsOpen Then
                     For j = 0 To serverNodes.Nodes.Count - 1
                         sNodeName = serverNodes.Nodes(j).Name
-                        If (Not ReportHelpers.ISEmpty(sNodeName)) And (sNodeName.ToLower <> "No Servers/Workstations found".ToLower) Then
+                        If (Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(sNodeName)) And (sNodeName.ToLower <> "No Servers/Workstations found".ToLower) Then
                             objSrcRs.AddNew()
                             If (useHostInput = True) Then
                                 objSrcRs("Src Name") = sNodeName
@@ -169,14 +169,14 @@ Partial Friend Class EnterpriseShareForm
                             objSrcRs.Update()
                         End If
                     Next
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mADConnectionMGR.DBEngine.MSAccess Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(objSrcRs, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(objSrcRs)
                     End If
                 End If
             Next
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mADConnectionMGR.DBEngine.MSAccess Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(retRS)
             Else
                 ReportHelpers.CloseDBConnectionEx(retRS)

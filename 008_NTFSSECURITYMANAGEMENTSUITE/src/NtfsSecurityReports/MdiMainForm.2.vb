@@ -2,12 +2,11 @@ Imports System.IO
 Imports NTFSSecurityManagementSuiteCommon
 
 Namespace NtfsSecurityReports
-Partial Friend Class MdiMainForm
+Partial Friend Class MainForm
 
     Inherits System.Windows.Forms.Form
 
 
-    Public WithEvents custom As System.Windows.Forms.ToolStripStatusLabel
     Public WithEvents fennodexProgBar As System.Windows.Forms.DataGridView
 
     Public Sub SetDataAvailableforReportViewer(ByRef ABFlag As Boolean)
@@ -25,7 +24,16 @@ ErrHandler:
     Public Sub SetCustomized(ByRef ABFilteredFlag As Boolean)
         custom.Visible = ABFilteredFlag
     End Sub
-    Private Sub PositionProgressGrid(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs)
+    Public Sub SetFiltered(ByRef ABFilteredFlag As Boolean)
+        _filterApplied = ABFilteredFlag
+        filterStatus.Visible = ABFilteredFlag
+    End Sub
+    Public Sub SetDataAvailable(ByRef ABDataFlag As Boolean)
+        ' The grid menu's export entries act on the active report's data.
+        MnuPopupExport.Enabled = ABDataFlag
+        MnuPopupPowerExport.Enabled = ABDataFlag
+    End Sub
+    Private Sub PositionProgressGrid(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles SbrMain.Resize
         ' The grid is moved only while a filter is applied. It sits 214 px left of the status
         ' strip's right edge and 3 px above its top; a strip 800 wide gives Left 586.
         If _filterApplied = True Then
@@ -40,22 +48,22 @@ ErrHandler:
     ''' On Error Resume Next lets every cleanup step run even if an earlier one fails. For example,
     ''' Kill raises an error when no .ark file matches, and the later steps still run.
     ''' </summary>
-    Private Sub HandleFormClosed(ByVal eventSender As Object, ByVal eventArgs As FormClosedEventArgs)
+    Private Sub HandleFormClosed(ByVal eventSender As Object, ByVal eventArgs As FormClosedEventArgs) Handles Me.FormClosed
         On Error Resume Next
         StartupModule.GObj_DataHandler = Nothing
         Dim TempFolder As String = String.Empty
         ' Deletes every .ark file in the folder that CurrentPath returns, not just those from this
         ' session.
         Kill(CurrentPath(TempFolder, False) & "\*.ark")
-        AppConstants.gobjConnectionMGR = Nothing
-        Shell.AppHost.Forms.frmSplash.Close()
+        NTFSSecurityManagementSuiteCommon.mVariables.gobjConnectionMGR = Nothing
+        My.Forms.frmSplash.Close()
     End Sub
 
     Public Sub AboutNTFSSecurityManagementSuite()
 
         Dim blnProductEvalExpired As Boolean
         Dim blnProductLicenced As Boolean
-        Dim enmResponse As AppConstants.DialogButton
+        Dim enmResponse As NTFSSecurityManagementSuiteCommon.mVariables.DialogButtonStyleEnum
 
         ' Licences are evaluated again after the dialog and any path reinitialisation, so the loop
         ' below works from current values.
@@ -72,10 +80,10 @@ ErrHandler:
         ' Each item must have at least a second column, since SubItems(1) supplies the version.
         ' The ribbon tab key is "<name> v<version>", e.g. "Audit v2.0".
         For Each lvItem In Modules.Items
-            StartupModule.CheckEval(False, lvItem.Text, lvItem.SubItems(1).Text)
+            mGlob.CheckEval(False, lvItem.Text, lvItem.SubItems(1).Text)
             ' DisplayModules decides whether a module that fails the check has its tab disabled or
             ' hidden. The same test drives both branches.
-            If ADConnectionManager.DisplayModules = DisplayType.DisableTabs Then
+            If ADConnectionManager.DisplayModules = mGlob.ModulesToDisplay.ShowAll Then
 
                 If gblnEvalExpired Or IsNothing(Trim(gstrLicenseType)) Then
                     wpfAddressCtrl.DisableRibbonTab(lvItem.Text & " v" & lvItem.SubItems(1).Text, True)
@@ -115,12 +123,12 @@ ErrHandler:
         End Try
     End Sub
     Public Sub MnuHelpReadMe_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs)
-        Shell.AppHost.Forms.frmReadMe.ShowDialog()
-        Shell.AppHost.Forms.frmReadMe = Nothing
+        My.Forms.frmReadMe.ShowDialog()
+        My.Forms.frmReadMe = Nothing
     End Sub
     Public Sub MnuHelpTips_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs)
-        Shell.AppHost.Forms.frmTips.ShowDialog()
-        Shell.AppHost.Forms.frmTips = Nothing
+        My.Forms.frmTips.ShowDialog()
+        My.Forms.frmTips = Nothing
     End Sub
 
     Public Sub MnuNewDomains_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs)
@@ -130,7 +138,7 @@ ErrHandler:
         Me.Refresh()
         ' The pending tab name goes to just one new window and is then cleared, so only the next
         ' window opened uses it.
-        If Not ReportHelpers.ISEmpty(_pendingTabName) Then
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(_pendingTabName) Then
             NewMDIChild.SelectedTabNameFromAP = _pendingTabName
         End If
         NewMDIChild.Show()
@@ -140,14 +148,14 @@ ErrHandler:
 
     Public Sub MnuNewReports_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs)
         ' Set as an MDI child of this window before Show so it opens inside it.
-        Shell.AppHost.Forms.frmViewBuiltinReports.MdiParent = CType(Me, Form)
+        My.Forms.frmViewBuiltinReports.MdiParent = CType(Me, Form)
         Me.Refresh()
-        Shell.AppHost.Forms.frmViewBuiltinReports.Show()
+        My.Forms.frmViewBuiltinReports.Show()
     End Sub
     Public Sub MnuNewResources_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs)
 
         Dim NewMDIChild As New ResourcesForm
-        If Not ReportHelpers.ISEmpty(_pendingTabName) Then
+        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(_pendingTabName) Then
             NewMDIChild.SelectedTabNameFromAP = _pendingTabName
         End If
         Me.Refresh()
@@ -164,7 +172,7 @@ ErrHandler:
 
     End Sub
     Public Sub MnuReportRefresh_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs)
-        ReportHelpers.RefreshData(116, AppConstants.SourceControlMode.SourceControlNothing)
+        ReportHelpers.RefreshData(116, NTFSSecurityManagementSuiteCommon.mVariables.SourceControlEnum.SourceControlNothing)
     End Sub
 
     Private Sub RunToolCommand(ByVal ImageKey As String)
@@ -195,12 +203,12 @@ ErrHandler:
                 ' dialog. Both references are dropped once the dialog closes.
                 ReportHelpers.MoveDataForTaskEx("Temp", objTempSet)
                 CurrForm = New ReportWizardForm
-                Shell.AppHost.Forms.frmPowerExport.gTaskSettings = objTempSet
-                Shell.AppHost.Forms.frmPowerExport.ShowDialog()
+                My.Forms.ReportWizardForm.gTaskSettings = objTempSet
+                My.Forms.ReportWizardForm.ShowDialog()
                 objTempSet = Nothing
-                Shell.AppHost.Forms.frmPowerExport = Nothing
+                My.Forms.ReportWizardForm = Nothing
             Case "scheduledtasks"
-                Shell.AppHost.Forms.frmSchedule.ShowDialog()
+                My.Forms.frmScheduleTask.ShowDialog()
 
             Case "arkhivestandardreports"
                 objTempSet = New TaskSettings

@@ -279,8 +279,8 @@ Namespace NtfsSecurityReports
         ''' case-insensitively. Adding a key that is already present throws ArgumentException.
         ''' </summary>
         Private SelectedReportsCollection As Microsoft.VisualBasic.Collection
-        Private PrimaryStep As ExportOptions2
-        Private SecondaryStep As ExportOptions2
+        Private PrimaryStep As ExportSettings
+        Private SecondaryStep As ExportSettings
         ''' <summary>
         ''' The step index fields from here to WizardStepCount all start at 0 until assigned. An
         ''' index that was never set therefore looks the same as one deliberately set to 0.
@@ -378,7 +378,7 @@ Namespace NtfsSecurityReports
         ''' </summary>
         Private ServerFolderMap As System.Collections.Generic.Dictionary(Of String, System.Collections.Generic.List(Of String))
         Private ActiveTreeView As System.Windows.Forms.TreeView
-        Private ReportNodeSelection As AppConstants.ObjectType
+        Private ReportNodeSelection As NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum
         Private SelectedProfileName As String
         ''' <summary>
         ''' The WithEvents rule above applies here too: assigning a new controller rebinds this

@@ -402,7 +402,7 @@ Partial Friend Class RevokePermissionWizard
 
 #End Region
 
-    Private Sub LoadDomainAccountsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdLoadDomainAccounts.Click
+    Private Sub LoadDomainAccountsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RemoveAccountButton.Click
         Try
 
         Catch ex As Exception
@@ -410,7 +410,7 @@ Partial Friend Class RevokePermissionWizard
         End Try
     End Sub
 
-    Private Sub LoadLocalAccountsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdLoadLocalAccounts.Click
+    Private Sub LoadLocalAccountsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChooseFolderButton.Click
         Try
 
         Catch ex As Exception
@@ -437,9 +437,9 @@ Partial Friend Class RevokePermissionWizard
         If ADConnectionManager.BackEndDatabase = 0 Then
             ' Stored server names carry a leading "\\", so a plain name such as SRV01 is matched
             ' as "\\SRV01".
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & ReportHelpers.Quotes("\\" & ServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & Replace(strDBName, "]", "]]") & "].dbo.[EnumerationtblAllAccounts] where [ServerName]= " & ReportHelpers.Quotes("\\" & ServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & Replace(strDBName, "]", "]]") & "].dbo.[EnumerationtblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
         End If
 
         If ADConnectionManager.BackEndDatabase = 0 Then
