@@ -4,10 +4,6 @@ Imports NTFSSecurityManagementSuiteCommon
 Imports NTFSSecurityManagementSuiteTaskCleaner.Wizards
 Imports Xunit
 
-' The tests of several parts point mGlob's data folder (shared state) at folders of their own, so
-' they run one at a time.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ' 009: the uninstall wizard's options applied to a data folder made for the test.
 Public Class CleanupTests
 

@@ -39,7 +39,7 @@ Public Class frmProcessingEvents
     ''' collection to one run. A call while the worker is still busy makes RunWorkerAsync throw,
     ''' which is caught and logged.
     ''' </summary>
-    Private Sub frmProcessingEvents_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+    Private Sub frmProcessingEvents_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated, Me.Shown
 
 
         Try
@@ -279,7 +279,7 @@ Public Class frmProcessingEvents
                 With objSettings
                     EvtLogListen = New EventLogListening(.HostName, .DomainName, .UserName, .Password, strEachEventText)
                     If strBackEndDatabase = "SQL" Then
-                        ADConnectionManager.BackEndDatabase = SQLServer
+                        ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
                         mGlob.DBNameforSQL = mGlob.GetDBNameForSQL(ADConnectionManager.SQLDatabaseCreation)
                         EvtLogListen.SQLDBName = ADConnectionManager.GetSQLDBName()
                         ' The comparison is case-sensitive, so any other spelling of the name
@@ -296,9 +296,9 @@ Public Class frmProcessingEvents
                         ADConnectionManager.SQLServerName = strSQLServerName
                         ADConnectionManager.SQLServerUserName = strSQLUserName
                         If IsWindowsSystem Then
-                            ADConnectionManager.CurrentAuthMode = SQLAuthMode.Windows
+                            ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication
                         Else
-                            ADConnectionManager.CurrentAuthMode = SQLAuthMode.SQLServer
+                            ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.SQLAuthentication
                             ' A password is looked up only for SQL Server authentication; Windows
                             ' authentication sends none.
                             ADConnectionManager.SQLServerUserPassword = ProfileManagment.GetPasswordForProfile(strSQLUserName)
@@ -358,6 +358,21 @@ Public Class frmProcessingEvents
         End Try
         Return Nothing
     End Function
+    ''' <summary>
+    ''' A mission that names no event IDs of its own takes the ones of the command line (field 2),
+    ''' without e-mail alerts.
+    ''' </summary>
+    Private Sub InitializeDefaultEventInfo(ByVal lstEventLogSettings As List(Of Channel.ListenerMissionSettings))
+        If lstEventLogSettings Is Nothing Then Exit Sub
+        For Each objSettings As Channel.ListenerMissionSettings In lstEventLogSettings
+            If objSettings.EventIDInfo Is Nothing OrElse objSettings.EventIDInfo.Count = 0 Then
+                objSettings.EventIDInfo = New List(Of Channel.EventInfoSpecification)
+                For Each strEventID As String In strEachEventID.Split(","c)
+                    objSettings.EventIDInfo.Add(New Channel.EventInfoSpecification(strEventID.Trim(), "", "False", "No", "", "", "", 0, ""))
+                Next
+            End If
+        Next
+    End Sub
     Private Function IsSQLServerSettingsAvailable() As Boolean
         Dim SQLConnSMC As SqlClient.SqlConnection = Nothing
         Dim errMessage As String = String.Empty
@@ -365,11 +380,11 @@ Public Class frmProcessingEvents
             If objAuditor Is Nothing Then objAuditor = New Audit
             ' A backend that is neither Access nor SQLServer falls through to False, so no
             ' collection runs.
-            If ADConnectionManager.BackEndDatabase = Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 If objAuditor.CheckForMDB("ChangeAuditor.dat") Then
                     Return True
                 End If
-            ElseIf ADConnectionManager.BackEndDatabase = SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 mGlob.DBNameforSQL = mGlob.GetDBNameForSQL(ADConnectionManager.SQLDatabaseCreation)
                 If objAuditor.CheckDB(NTFSChangeAuditorAnalyser.Database.SQLDBName) Then
                     Return True
@@ -412,7 +427,7 @@ Public Class frmProcessingEvents
                 objSchedulerSetting.EnableSchedule = True
                 Dim taskActionInfo As New ScheduleTaskAction
                 objSchedulerSetting.Actions = New List(Of ScheduleTaskAction)
-                taskActionInfo.ActionType = ScheduleTaskActionType.RunEXE                               'provide execution
+                taskActionInfo.ActionType = ScheduleTaskActionType.StartProgram                               'provide execution
                 taskActionInfo.ScheduleTaskRunnerAbsolutePath = Application.StartupPath & "\NTFSChangeAuditorSchedule.exe"            'your application path
                 ' The task name is also the only argument given to the scheduled executable.
                 taskActionInfo.ScheduleTaskRunnerArguments = strTaskName  'parameters
