@@ -14,6 +14,7 @@ Public Class TaskConfigurationInputs
     Public Const DEFAULT_TASK As String = "NTFSSADefaultTask"
     Public GObj_DataHandler As NTFSAuditorManager.DataHandler = New NTFSAuditorManager.DataHandler()
     Public Property InputtedReportParameters As TaskInputs = New TaskInputs
+    Private BLN_CheckDB As Boolean
 
     ''' <summary>
     ''' GUI Application uses this function
@@ -43,27 +44,27 @@ Public Class TaskConfigurationInputs
             IsMultipleDBSupported = Nothing
             bln_DB = FindDatabase(System.IO.Path.Combine(CurrentPath("Settings", True), "SQLServerDetails.xml"), blnIsWinAuth, ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, IsMultipleDBSupported)
             If bln_DB = "MDB" Then
-                ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.enumBackEndDatabase.MDB
+                ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess
             Else
-                ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.enumBackEndDatabase.SQLServer
+                ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.SQLServer
             End If
 
             ' The flag was read from the IsSingleDatabaseSupported column, so False here selects
             ' CREATE_MULTIPLE_DATABASES and True selects USE_SINGLE_DATABASE.
             If Not IsMultipleDBSupported Then
-                ADConnectionManager.SQLDatabaseCreation = NTFSSecurityManagementSuiteCommon.mGlob.SQLDatabaseCreation.CREATE_MULTIPLE_DATABASES
+                ADConnectionManager.SQLDatabaseCreation = NTFSSecurityManagementSuiteCommon.mGlob.SQLDatabaseCreation.MultipleDB
             Else
-                ADConnectionManager.SQLDatabaseCreation = NTFSSecurityManagementSuiteCommon.mGlob.SQLDatabaseCreation.USE_SINGLE_DATABASE
+                ADConnectionManager.SQLDatabaseCreation = NTFSSecurityManagementSuiteCommon.mGlob.SQLDatabaseCreation.SingleDB
             End If
             ' Only SQL authentication needs the stored password. Windows authentication uses the
             ' current logon.
             If (Not blnIsWinAuth) Then
-                ADConnectionManager.CurrentAuthMode = NTFSSecurityManagementSuiteCommon.mGlob.AuthenticationMode.SQL_SERVER_AUTHENTICATION
+                ADConnectionManager.CurrentAuthMode = NTFSSecurityManagementSuiteCommon.mGlob.AuthenticationMode.SQLAuthentication
                 ADConnectionManager.SQLServerUserPassword = ProfileManagment.GetPasswordForProfile(ADConnectionManager.SQLServerUserName)
             Else
-                ADConnectionManager.CurrentAuthMode = NTFSSecurityManagementSuiteCommon.mGlob.AuthenticationMode.WINDOW_AUTHENTICATION
+                ADConnectionManager.CurrentAuthMode = NTFSSecurityManagementSuiteCommon.mGlob.AuthenticationMode.WindowsAuthentication
             End If
-            If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.enumBackEndDatabase.SQLServer Then
+            If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.SQLServer Then
 
                 ' Under SQL authentication, a missing server name, user name or password also
                 ' flags a first-time load, as if no settings file existed.
@@ -189,23 +190,23 @@ theExit:
         IsMultipleDBSupported = Nothing
         bln_DB = FindDatabase(System.IO.Path.Combine(CurrentPath("Settings", True), "SQLServerDetails.xml"), blnIsWinAuth, ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, IsMultipleDBSupported)
         If bln_DB = "MDB" Then
-            ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.enumBackEndDatabase.MDB
+            ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess
         Else
-            ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.enumBackEndDatabase.SQLServer
+            ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.SQLServer
         End If
 
         If Not IsMultipleDBSupported Then
-            ADConnectionManager.SQLDatabaseCreation = NTFSSecurityManagementSuiteCommon.mGlob.SQLDatabaseCreation.CREATE_MULTIPLE_DATABASES
+            ADConnectionManager.SQLDatabaseCreation = NTFSSecurityManagementSuiteCommon.mGlob.SQLDatabaseCreation.MultipleDB
         Else
-            ADConnectionManager.SQLDatabaseCreation = NTFSSecurityManagementSuiteCommon.mGlob.SQLDatabaseCreation.USE_SINGLE_DATABASE
+            ADConnectionManager.SQLDatabaseCreation = NTFSSecurityManagementSuiteCommon.mGlob.SQLDatabaseCreation.SingleDB
         End If
         If (Not blnIsWinAuth) Then
-            ADConnectionManager.CurrentAuthMode = NTFSSecurityManagementSuiteCommon.mGlob.AuthenticationMode.SQL_SERVER_AUTHENTICATION
+            ADConnectionManager.CurrentAuthMode = NTFSSecurityManagementSuiteCommon.mGlob.AuthenticationMode.SQLAuthentication
             ADConnectionManager.SQLServerUserPassword = ProfileManagment.GetPasswordForProfile(ADConnectionManager.SQLServerUserName)
         Else
-            ADConnectionManager.CurrentAuthMode = NTFSSecurityManagementSuiteCommon.mGlob.AuthenticationMode.WINDOW_AUTHENTICATION
+            ADConnectionManager.CurrentAuthMode = NTFSSecurityManagementSuiteCommon.mGlob.AuthenticationMode.WindowsAuthentication
         End If
-        If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.enumBackEndDatabase.SQLServer Then
+        If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.SQLServer Then
 
             If Not blnIsWinAuth Then
                 If (String.IsNullOrEmpty(ADConnectionManager.SQLServerName) Or String.IsNullOrEmpty(ADConnectionManager.SQLServerUserName) Or String.IsNullOrEmpty(ADConnectionManager.SQLServerUserPassword)) Then
@@ -226,10 +227,10 @@ theExit:
         Zap("tblADServers", CurrentPath("NTFSSAMain.lst", True), "")
 
 
-        If BackEndDatabase = enumBackEndDatabase.SQLServer Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ' SQL tables are touched only when a server name is set, and, under SQL
             ' authentication, a user name and password as well.
-            If IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(CurrentAuthMode = AuthenticationMode.WINDOW_AUTHENTICATION, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) = True Then
+            If IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(CurrentAuthMode = AuthenticationMode.WindowsAuthentication, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) = True Then
                 GObj_DataHandler.CheckSQLDBTables("DomainList")
                 GObj_DataHandler.CheckSQLDBTables("Filter")
                 GObj_DataHandler.CheckSQLDBTables("TempScheduleInfo")
@@ -248,13 +249,13 @@ theExit:
         With Arkobj
             .ErrorLogFileName = CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
         End With
-        If BackEndDatabase = enumBackEndDatabase.MDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             With Arkobj
                 .IsMDB = True
                 .GetDomainList(CurrentPath("NTFSSAMain.lst", True))
             End With
-        ElseIf BackEndDatabase = enumBackEndDatabase.SQLServer Then
-            If IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(CurrentAuthMode = AuthenticationMode.WINDOW_AUTHENTICATION, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) = True Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+            If IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(CurrentAuthMode = AuthenticationMode.WindowsAuthentication, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) = True Then
                 With Arkobj
                     .IsMDB = False
                     GObj_DataHandler.CheckSQLDBTables("DomainList")
@@ -270,14 +271,14 @@ theExit:
             End If
         End If
 
-        If BackEndDatabase = enumBackEndDatabase.MDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordsetEx(objRecordset)
             CloseDBConnectionEx(objConn)
         End If
 
         Arkobj = Nothing
 
-        If gFennodexEvalType = NTFSSecurityManagementSuiteCommon.mGlob.FENNODEXEvalType.eval_or_fulltrial Then
+        If gFennodexEvalType = NTFSSecurityManagementSuiteCommon.mGlob.FENNODEXEvalType.Evaluation Then
         End If
         'Read ConnectionDetails.xml and populate Connections register.
 
@@ -289,8 +290,8 @@ theExit:
         GObj_DataHandler.CheckDb("TempScheduleInfo")
         GObj_DataHandler.CheckDb("Reports")
         GObj_DataHandler.CheckDb("Power Search")
-        If BackEndDatabase = enumBackEndDatabase.SQLServer Then
-            If IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(CurrentAuthMode = AuthenticationMode.WINDOW_AUTHENTICATION, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) = True Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+            If IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(CurrentAuthMode = AuthenticationMode.WindowsAuthentication, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) = True Then
                 ' SQL Server counterparts of the list tables emptied by Zap above. The table names
                 ' carry the GetSQLTablesName() prefix.
                 ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & "MainDBtblDomains]", ADConnectionManager.GetSQLDBName, "")
@@ -376,7 +377,7 @@ theExit:
         Try
 
             'Opens database connection
-            If BackEndDatabase = enumBackEndDatabase.MDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 blnDBConnSuccess = OpenConnection(objConn, CurrentPath("NTFSSAInfo.src", True))
             Else
                 blnDBConnSuccess = OpenDBConnectionEx(objConn, GetSQLDBName())
@@ -397,10 +398,10 @@ theExit:
                 ExecuteWithParameters(objConn, "Insert into " & GetFormattedTableName("tblFolderPermReportLevelOptions") & "([TaskName],[ReportID],[Hide Identical Permissions],[Include Membership],[Include SID],[CanValidate],[SkipCollection],[ValdSMTPServer],[ValdMailBody],[ValdMailSubject],[ValdFromAddress],[ValdToAddress]) values(?,?," & Quotes("Y") & "," & Quotes("N") & "," & Quotes("N") & "," & Quotes("N") & "," & Quotes("N") & "," & Quotes("") & "," & Quotes("") & "," & Quotes("") & "," & Quotes("") & "," & Quotes("") & ")", TaskName, ReportID)
             End If
 
-            If BackEndDatabase = enumBackEndDatabase.MDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' WHERE 1=2 returns no rows, only the column layout that AddNew needs. The delete
                 ' that follows therefore cannot remove anything already held in this recordset.
-                blnRecordsetCreatedSuccess = OpenRecordSet(objRecordset, "SELECT * FROM tblSharedFoldersList WHERE 1=2", objConn, mGlob.CursorTypeEnum.DYNAMIC, mGlob.LockTypeEnum.OPTIMISTIC, mGlob.CursorLocationEnum.USE_CLIENT)
+                blnRecordsetCreatedSuccess = OpenRecordSet(objRecordset, "SELECT * FROM tblSharedFoldersList WHERE 1=2", objConn, mGlob.CursorTypeEnum.adOpenDynamic, mGlob.LockTypeEnum.adLockOptimistic, mGlob.CursorLocationEnum.adUseClient)
                 ExecuteWithParameters(objConn, "Delete from " & GetFormattedTableName("tblSharedFoldersList") & " Where [TaskName]=?", TaskName)
 
             Else
@@ -427,12 +428,12 @@ theExit:
             End If
             ' Each recordset and connection is closed with the helper that matches how it was
             ' opened for the current back end.
-            If BackEndDatabase = enumBackEndDatabase.MDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(objRecordset, True)
             Else
                 CloseRecordsetEx(objRecordset)
             End If
-            If BackEndDatabase = enumBackEndDatabase.MDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objConn)
             Else
                 CloseDBConnectionEx(objConn)
@@ -441,12 +442,12 @@ theExit:
             Dim DBType As String = String.Empty
             ' Stays True for MDB. Only SQL Server with multiple databases sets it to False.
             Dim isSingleDB As Boolean = True
-            If BackEndDatabase = enumBackEndDatabase.MDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 DBType = "MDB"
-            ElseIf BackEndDatabase = enumBackEndDatabase.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 DBType = "SQL"
-                If SQLDatabaseCreation = NTFSSecurityManagementSuiteCommon.mGlob.SQLDatabaseCreation.USE_SINGLE_DATABASE Then
+                If ADConnectionManager.SQLDatabaseCreation = NTFSSecurityManagementSuiteCommon.mGlob.SQLDatabaseCreation.SingleDB Then
                     ' in case of Single DB only table
                     isSingleDB = True
 
@@ -497,7 +498,7 @@ theExit:
         databaseName = InputName
         ' On SQL Server the name becomes prefix & "Info" & InputName. For example, prefix "X" with
         ' "tblScheduleMain" gives "XInfotblScheduleMain". On MDB the name is returned unchanged.
-        If BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.enumBackEndDatabase.SQLServer Then
+        If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.SQLServer Then
             databaseName = ADConnectionManager.GetSQLTablesName() & "Info" & InputName
         End If
         Return databaseName
