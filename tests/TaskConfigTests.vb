@@ -1,0 +1,38 @@
+Imports System.IO
+Imports NTFSSecurityManagementSuiteCommon
+Imports Xunit
+
+' 003: the task configuration's command line written to the settings the suite starts from.
+Public Class TaskConfigTests
+
+    Private ReadOnly mDataFolder As String
+
+    Public Sub New()
+        Dim strRoot As String = Path.Combine(Path.GetTempPath(), "TaskConfigTests-" & Guid.NewGuid().ToString("N"))
+        mDataFolder = Path.Combine(strRoot, "Pelvera NTFS Security Management Suite")
+        Directory.CreateDirectory(Path.Combine(mDataFolder, "Settings"))
+        mGlob.CommonAppDataPath = strRoot
+        mGlob.CommonApplicationPath = Nothing
+        ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = mDataFolder
+        ProductConfiguration.ConfigurationManager.Serialize()
+    End Sub
+
+    <Fact>
+    Public Sub SQLServerSwitches_AreWrittenToTheDatabaseSettings()
+        Dim objSettings As New NTFSSATaskConfig.SQLSettings("/FP tasks.xml /D SQL /SRV 127.0.0.1 /U sa /P secret /SQLAM False")
+        Assert.True(objSettings.SetInputsInConfigFile())
+
+        Assert.True(Utilities.IsDataBaseSettingsAvailable())
+        Assert.Equal(CInt(mGlob.backendDatabase.SQLServer), ADConnectionManager.BackEndDatabase)
+        Assert.Equal("127.0.0.1", ADConnectionManager.SQLServerName)
+        Assert.Equal(CInt(mGlob.AuthenticationMode.SQLAuthentication), ADConnectionManager.CurrentAuthMode)
+        Assert.Equal("secret", ADConnectionManager.SQLServerUserPassword)
+    End Sub
+
+    <Fact>
+    Public Sub SQLServerWithoutPassword_IsRefused()
+        Dim objSettings As New NTFSSATaskConfig.SQLSettings("/D SQL /SRV 127.0.0.1 /U sa")
+        Assert.False(objSettings.SetInputsInConfigFile())
+        Assert.False(File.Exists(Path.Combine(mDataFolder, "Settings", "SQLServerDetails.xml")))
+    End Sub
+End Class
