@@ -20,13 +20,18 @@ Public Class TaskConfigTests
     <Fact>
     Public Sub SQLServerSwitches_AreWrittenToTheDatabaseSettings()
         Dim objSettings As New NTFSSATaskConfig.SQLSettings("/FP tasks.xml /D SQL /SRV 127.0.0.1 /U sa /P secret /SQLAM False")
-        Assert.True(objSettings.SetInputsInConfigFile())
+        Try
+            Assert.True(objSettings.SetInputsInConfigFile())
 
-        Assert.True(Utilities.IsDataBaseSettingsAvailable())
-        Assert.Equal(CInt(mGlob.backendDatabase.SQLServer), ADConnectionManager.BackEndDatabase)
-        Assert.Equal("127.0.0.1", ADConnectionManager.SQLServerName)
-        Assert.Equal(CInt(mGlob.AuthenticationMode.SQLAuthentication), ADConnectionManager.CurrentAuthMode)
-        Assert.Equal("secret", ADConnectionManager.SQLServerUserPassword)
+            Assert.True(Utilities.IsDataBaseSettingsAvailable())
+            Assert.Equal(CInt(mGlob.backendDatabase.SQLServer), ADConnectionManager.BackEndDatabase)
+            Assert.Equal("127.0.0.1", ADConnectionManager.SQLServerName)
+            Assert.Equal(CInt(mGlob.AuthenticationMode.SQLAuthentication), ADConnectionManager.CurrentAuthMode)
+            Assert.Equal("secret", ADConnectionManager.SQLServerUserPassword)
+        Finally
+            ' The back end is process-wide: the other tests work on the local file.
+            ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
+        End Try
     End Sub
 
     <Fact>
