@@ -40,4 +40,23 @@ Public Class TaskConfigTests
         Assert.False(objSettings.SetInputsInConfigFile())
         Assert.False(File.Exists(Path.Combine(mDataFolder, "Settings", "SQLServerDetails.xml")))
     End Sub
+
+    <Fact>
+    Public Sub TaskCreation_WritesTheConfiguredTaskToTheLocalDatabase()
+        Dim strConfigFile As String = Path.Combine(mDataFolder, "Tasks.xml")
+        File.WriteAllText(strConfigFile, "<TaskInputs><TaskItemInput><ReportInputs><TaskName>Weekly</TaskName><ReportID>Report211</ReportID><FolderPath>\\SRV01\Share</FolderPath><ExportFormat>CSV</ExportFormat></ReportInputs></TaskItemInput></TaskInputs>")
+        Dim objTaskConfig As New NTFSSATaskConfig.TaskConfigurationInputs
+        objTaskConfig.StartTaskCreation(strConfigFile)
+
+        Dim dsTasks As New System.Data.DataSet
+        dsTasks.ReadXml(Path.Combine(mDataFolder, "Schedules.XML"))
+        Assert.Equal("Weekly", dsTasks.Tables(0).Rows(0)("TaskName"))
+        Dim objConn As Object = Nothing
+        Dim objRs As Object = Nothing
+        Assert.True(mGlob.OpenConnection(objConn, mGlob.CurrentPath("NTFSSAInfo.src", True)))
+        Assert.True(mGlob.OpenRecordSet(objRs, "SELECT [Folder Path] FROM tblSharedFoldersList WHERE [TaskName]='Weekly'", objConn, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient))
+        Assert.Equal("\\SRV01\Share", CStr(objRs.Fields("Folder Path").Value))
+        objRs.Close()
+        objConn.Close()
+    End Sub
 End Class
