@@ -33,7 +33,7 @@ Partial Friend Class ComputerTreeForm
         Dim strReportHostInputTableName As String
         ' ** Get scheduled table for all database
 
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If blnFromSchedule = True Then
                 strDBName = _dataHandler.DbName("TempScheduleInfo")
             Else
@@ -53,15 +53,15 @@ Partial Friend Class ComputerTreeForm
         strReportHostInputTableName = "[" & ADConnectionManager.GetSQLTablesName & strSingleSQLTableName & "tblReportHostInputSettings]"
 
         ' ** Firstly, clear previous input (if any) for this report
-        strSQLStatement = "Delete from " & strReportHostInputTableName & " WHERE [Report Name] = " & AppHelpers.Quotes(strReportName)
+        strSQLStatement = "Delete from " & strReportHostInputTableName & " WHERE [Report Name] = " & mGlob.Quotes(strReportName)
         ' The task filter is added only for a non-empty task name. Without it the delete removes
         ' this report's rows for every task.
-        If Not AppHelpers.ISEmpty(strTaskName) = True Then
-            strSQLStatement = strSQLStatement & " And [TaskName] = " & AppHelpers.Quotes(strTaskName)
+        If Not mGlob.ISEmpty(strTaskName) = True Then
+            strSQLStatement = strSQLStatement & " And [TaskName] = " & mGlob.Quotes(strTaskName)
         End If
 
         ' ** Only for Access database
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ConnObject = CreateObject("ADODB.Connection")
             ' ** Open up connection
             blnFound = OpenConnection(ConnObject, strDBName)
@@ -89,17 +89,17 @@ Partial Friend Class ComputerTreeForm
                 ReportHostInputRSTObject("Host Input Option") = HostInputOption
                 ' TaskName is only written when one is given, matching the filter used for the
                 ' delete.
-                If Not AppHelpers.ISEmpty(strTaskName) = True Then ReportHostInputRSTObject("TaskName") = strTaskName
+                If Not mGlob.ISEmpty(strTaskName) = True Then ReportHostInputRSTObject("TaskName") = strTaskName
                 ReportHostInputRSTObject("Profile Name") = strProfileName
                 ReportHostInputRSTObject("Profile Type") = ProfileType
                 ReportHostInputRSTObject.Update()
-                If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(ReportHostInputRSTObject)
                 Else
                     CloseRecordsetEx(ReportHostInputRSTObject)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(ConnObject)
             Else
                 CloseDBConnectionEx(ConnObject)
@@ -108,12 +108,12 @@ Partial Friend Class ComputerTreeForm
 ' Both the normal path and the error path (via Resume L0) end here, so the close helpers can run a
 ' second time. They can also get Nothing if the error came before the objects were created.
 L0:
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(ReportHostInputRSTObject)
         Else
             CloseRecordsetEx(ReportHostInputRSTObject)
         End If
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(ConnObject)
         Else
             CloseDBConnectionEx(ConnObject)
@@ -127,7 +127,7 @@ L1:
     End Sub
     ''' <summary>
     ''' Stored options are removed for every option value, but a new row is written only for
-    ''' UseScanProfile. Any other option leaves no stored row. For search reports the delete matches
+    ''' HostInputOptionFromScanProfile. Any other option leaves no stored row. For search reports the delete matches
     ''' TaskName in the TempScheduleInfo store instead of Report Name in Reports.
     ''' </summary>
     Public Sub SavePermissionReportHostInputOption(ByRef strReportName As String, ByRef ReportHostInputOption As ReportHostInputOptionEnum, ByRef strProfileName As String, ByRef ScanProfileType As ScanProfileTypeEnum, ByVal Stepno As Integer, Optional ByVal IsSearchReport As Boolean = False, Optional ByVal strSearchReportName As String = Nothing)
@@ -139,7 +139,7 @@ L1:
         Dim strReportHostInputTable As String
 
         ' ** Find database and field name
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If IsSearchReport = False Then
                 strDBName = _dataHandler.DbName("Reports")
             Else
@@ -158,14 +158,14 @@ L1:
 
         ' ** Build input options SQL string
         If IsSearchReport = False Then
-            strSQLStr = "[Report Name] = " & AppHelpers.Quotes(strReportName)
+            strSQLStr = "[Report Name] = " & mGlob.Quotes(strReportName)
         Else
-            strSQLStr = "[TaskName] = " & AppHelpers.Quotes(strSearchReportName)
+            strSQLStr = "[TaskName] = " & mGlob.Quotes(strSearchReportName)
         End If
         strSQLStr = strSQLStr
 
         ' ** First, zap the input options already stored (if any)
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Zap(strReportHostInputTable, strDBName, strSQLStr)
         Else
             ZapSQLTable(strReportHostInputTable, strDBName, strSQLStr)
@@ -173,7 +173,7 @@ L1:
 
         ' BugID:688
 
-        If ReportHostInputOption = ReportHostInputOptionEnum.UseScanProfile Then
+        If ReportHostInputOption = ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
 
             ' ** Set the selected option for report
             ' BugId:688
@@ -201,7 +201,7 @@ L1:
 
         ' ** Get scheduled table for all database
 
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strDBName = _dataHandler.DbName("Reports")
         Else
             strDBName = _dataHandler.SingleSQLDbName("Reports")
@@ -211,8 +211,8 @@ L1:
         strReportHostInputTableName = "[" & ADConnectionManager.GetSQLTablesName & strSingleSQLTableName & "tblReportHostInputSettings]"
 
         ' ** Firstly, clear previous input (if any) for this report
-        strSQLStatement = "Delete from " & strReportHostInputTableName & " WHERE [Report Name] = " & AppHelpers.Quotes(strReportName)
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        strSQLStatement = "Delete from " & strReportHostInputTableName & " WHERE [Report Name] = " & mGlob.Quotes(strReportName)
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ConnObject = CreateObject("ADODB.Connection")
             ' ** Open up connection
             blnFound = OpenConnection(ConnObject, strDBName)
@@ -227,7 +227,7 @@ L1:
             ' ** Execute SQL
             ConnObject.Execute(strSQLStatement, , 128)
 
-            If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHostInputRSTObject = CreateObject("ADODB.Recordset")
                 blnRecOpen = OpenRecordSet(ReportHostInputRSTObject, "SELECT * FROM " & strReportHostInputTableName & " WHERE 1=2", ConnObject)
             Else
@@ -241,25 +241,25 @@ L1:
                 ReportHostInputRSTObject("Profile Name") = strProfileName
                 ReportHostInputRSTObject("Profile Type") = ProfileType
                 ReportHostInputRSTObject.Update()
-                If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(ReportHostInputRSTObject)
                 Else
                     CloseRecordsetEx(ReportHostInputRSTObject)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(ConnObject)
             Else
                 CloseDBConnectionEx(ConnObject)
             End If
         End If
 L0:
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(ReportHostInputRSTObject)
         Else
             CloseRecordsetEx(ReportHostInputRSTObject)
         End If
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(ConnObject)
         Else
             CloseDBConnectionEx(ConnObject)
@@ -414,8 +414,8 @@ L1:
         Dim lngProfileIndex As Short
         On Error GoTo L1
         ' A blank or whitespace-only name leaves the combo box as it is and shows no message.
-        If Not AppHelpers.ISEmpty(Trim(strProfileName)) Then
-            If AppHelpers.IsItemPresentInList(ScanProfilesComboBox, strProfileName, lngProfileIndex) = True Then
+        If Not mGlob.ISEmpty(Trim(strProfileName)) Then
+            If mGlob.IsItemPresentInList(ScanProfilesComboBox, strProfileName, lngProfileIndex) = True Then
                 If lngProfileIndex >= 0 Then
                     ' The match is shown by setting Text; lngProfileIndex is only tested for a
                     ' non-negative value.
@@ -423,7 +423,7 @@ L1:
                 End If
             Else
                 ' Only reached for a non-blank name that is not in the list.
-                MsgBox("The Profile " & AppHelpers.Quotes(strProfileName) & " was not found.", MsgBoxStyle.Exclamation Or vbOKOnly, GStr_MsgCap)
+                MsgBox("The Profile " & mGlob.Quotes(strProfileName) & " was not found.", MsgBoxStyle.Exclamation Or vbOKOnly, GStr_MsgCap)
             End If
         End If
 L0:
@@ -454,7 +454,7 @@ L1:
     End Function
     ''' <summary>
     ''' Returns the stored host-input option for a report, with task name and store chosen as in
-    ''' SetReportHostInputOption. When nothing is found, the result is PerformDynamicLookup with the
+    ''' SetReportHostInputOption. When nothing is found, the result is HostInputOptionFromNetwork with the
     ''' profile outputs left at their defaults.
     ''' </summary>
     Public Function GetReportHostInputOption(ByVal strReportName As String, ByVal strTaskName As String, ByVal blnFromSchedule As Boolean, ByRef strProfileName As String, ByRef ProfileType As ScanProfileTypeEnum) As Short
@@ -474,11 +474,11 @@ L1:
         ' The outputs are reset first, so a missing row or a failed read still leaves defined
         ' values in the caller's variables.
         strProfileName = Nothing
-        ProfileType = ScanProfileTypeEnum.malt_PermissionScanProfile
+        ProfileType = ScanProfileTypeEnum.spTypeUnknown
 
         ' ** Get scheduled table for all database
 
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If blnFromSchedule = True Then
                 strDBName = _dataHandler.DbName("TempScheduleInfo")
             Else
@@ -497,14 +497,14 @@ L1:
         strReportHostInputTableName = "[" & ADConnectionManager.GetSQLTablesName & strSingleSQLTableName & "tblReportHostInputSettings]"
 
         ' ** Get desired option
-        strCriteria = " WHERE [Report Name] = " & AppHelpers.Quotes(strReportName)
+        strCriteria = " WHERE [Report Name] = " & mGlob.Quotes(strReportName)
         ' Without a task name, any row for the report can match, whatever its task.
-        If Not AppHelpers.ISEmpty(strTaskName) = True Then
-            strCriteria = strCriteria & " And [TaskName] = " & AppHelpers.Quotes(strTaskName)
+        If Not mGlob.ISEmpty(strTaskName) = True Then
+            strCriteria = strCriteria & " And [TaskName] = " & mGlob.Quotes(strTaskName)
         End If
 
         ' ** Only for Access database
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ConnObject = CreateObject("ADODB.Connection")
             ' ** Open up connection
             blnFound = OpenConnection(ConnObject, strDBName)
@@ -523,7 +523,7 @@ L1:
 
         ' Set after the connection attempt. An error raised before this line resumes at L0 with
         ' iReportHostInputOption still 0.
-        iReportHostInputOption = ReportHostInputOptionEnum.PerformDynamicLookup
+        iReportHostInputOption = ReportHostInputOptionEnum.HostInputOptionFromNetwork
         If blnFound = True Then
             If blnRecOpen = True Then
                 ' Only the first matching row is read, and the query sets no order.
@@ -534,13 +534,13 @@ L1:
                     ' enum output.
                     ProfileType = CInt(ReportHostInputRSTObject("Profile Type").Value)
                 End If
-                If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(ReportHostInputRSTObject)
                 Else
                     CloseRecordsetEx(ReportHostInputRSTObject)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(ConnObject)
             Else
                 CloseDBConnectionEx(ConnObject)
@@ -551,12 +551,12 @@ L0:
         ' follows.
         GetReportHostInputOption = iReportHostInputOption
 
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(ReportHostInputRSTObject)
         Else
             CloseRecordsetEx(ReportHostInputRSTObject)
         End If
-        If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(ConnObject)
         Else
             CloseDBConnectionEx(ConnObject)
