@@ -11,11 +11,6 @@ Partial Public Class BuiltinReports
 
     'Variable for maintable name
 
-    ''' <summary>
-    ''' These suffixes follow a SID to key inherited rules. Explicit rules use "$AllowNI" and
-    ''' "$DenyNI", written as literals.
-    ''' </summary>
-    Public Const ALLOW As String = "$Allow"
 
 #End Region
 
@@ -624,7 +619,7 @@ Partial Public Class BuiltinReports
 
         Dim lstFilesCollection As List(Of String) = New List(Of String)
         Dim objAuthType As Object = Nothing
-        Dim objOwnerSID As HfayH.oBU8f.r = Nothing
+        Dim objOwnerSID As mVariables.ConMGRConnectionStatusEnum = Nothing
         Dim objOwnerSID1 As Object = Nothing
         Dim blnFileGroup As Boolean = False
         Dim blnIsError As Boolean = False

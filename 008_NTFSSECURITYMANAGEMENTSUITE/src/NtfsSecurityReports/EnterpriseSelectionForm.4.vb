@@ -4,7 +4,7 @@ Namespace NtfsSecurityReports
 Partial Friend Class EnterpriseSelectionForm
     Inherits System.Windows.Forms.Form
 
-    Private Sub RebuildScheduleRows(ByRef reportsTree As Object, ByRef hostsTree As Object, ByRef isHostInput As Boolean, ByRef hostInputOption As AppConstants.HostInputSource, Optional ByVal profileName As String = "", Optional ByVal listType As AppConstants.ComputerListType = AppConstants.ComputerListType.spTypeUnknown)
+    Private Sub RebuildScheduleRows(ByRef reportsTree As Object, ByRef hostsTree As Object, ByRef isHostInput As Boolean, ByRef hostInputOption As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum, Optional ByVal profileName As String = "", Optional ByVal listType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown)
         Dim reportIndex As Short
         Dim hostIndex As Short
         Dim connection As Object = Nothing
@@ -18,10 +18,10 @@ Partial Friend Class EnterpriseSelectionForm
         Dim processTab As Boolean
         ' Only the Access and SQL Server back ends open a connection. With any other back end,
         ' nothing is deleted or written.
-        If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DBTypeEnum.dbTypeMDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             connection = CreateObject("ADODB.Connection")
             isConnected = OpenConnection(connection, GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DBTypeEnum.dbTypeSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             isConnected = OpenDBConnectionEx(connection, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             tablePrefix = GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
@@ -42,14 +42,14 @@ Partial Friend Class EnterpriseSelectionForm
                     connection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & tablePrefix & "tblSchedules] where [STab] = " & Quotes(tabName), , 128S)
                 End If
                 Call SaveReportHostInputOption(tabName, vbNullString, True, hostInputOption, profileName, listType)
-                If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DBTypeEnum.dbTypeMDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     recordset = CreateObject("ADODB.Recordset")
                     ' The "where 1=2" query returns no rows. The recordset is opened only so
                     ' AddNew can append rows. Here the table is named without the prefix, while
                     ' the delete above uses the prefixed name; for Access, tablePrefix stays
                     ' empty.
                     isRecordsetOpen = OpenRecordSet(recordset, "Select * from tblSchedules where 1=2", connection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DBTypeEnum.dbTypeSQL Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     isRecordsetOpen = mGlob.OpenRecordsetEx(connection, recordset, "Select * from [" & ADConnectionManager.GetSQLTablesName() & tablePrefix & "tblSchedules] where 1=2")
                 End If
                 If isRecordsetOpen Then
@@ -82,14 +82,14 @@ Partial Friend Class EnterpriseSelectionForm
                             recordset.Update()
                         End If
                     Next hostIndex
-                    If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DBTypeEnum.dbTypeMDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(recordset, True)
                     Else
                         CloseRecordsetEx(recordset)
                     End If
                 End If
             Next
-            If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DBTypeEnum.dbTypeMDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(connection)
             Else
                 CloseDBConnectionEx(connection)
@@ -97,7 +97,7 @@ Partial Friend Class EnterpriseSelectionForm
         End If
     End Sub
 
-    Private Sub RebuildScheduleRowsAlt(ByRef reportsTree As Object, ByRef hostsTree As Object, ByRef isHostInput As Boolean, ByRef hostInputOption As AppConstants.HostInputSource, Optional ByVal profileName As String = "", Optional ByVal listType As AppConstants.ComputerListType = AppConstants.ComputerListType.spTypeUnknown)
+    Private Sub RebuildScheduleRowsAlt(ByRef reportsTree As Object, ByRef hostsTree As Object, ByRef isHostInput As Boolean, ByRef hostInputOption As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum, Optional ByVal profileName As String = "", Optional ByVal listType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown)
         Dim reportIndex As Short
         Dim hostIndex As Short
         Dim connection As Object = Nothing
@@ -108,10 +108,10 @@ Partial Friend Class EnterpriseSelectionForm
         Dim hostName As String
         Dim tabName As String
         Dim tablePrefix As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DBTypeEnum.dbTypeMDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             connection = CreateObject("ADODB.Connection")
             isConnected = OpenConnection(connection, GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DBTypeEnum.dbTypeSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             isConnected = OpenDBConnectionEx(connection, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             tablePrefix = GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
@@ -120,10 +120,10 @@ Partial Friend Class EnterpriseSelectionForm
                 tabName = reportsTree.Nodes(reportIndex).Name
                 connection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & tablePrefix & "tblSchedules] where [STab] = " & Quotes(tabName), , 128S)
                 Call SaveReportHostInputOption(tabName, vbNullString, True, hostInputOption, profileName, listType)
-                If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DBTypeEnum.dbTypeMDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     recordset = CreateObject("ADODB.Recordset")
                     isRecordsetOpen = OpenRecordSet(recordset, "Select * from tblSchedules where 1=2", connection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DBTypeEnum.dbTypeSQL Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     isRecordsetOpen = mGlob.OpenRecordsetEx(connection, recordset, "Select * from [" & ADConnectionManager.GetSQLTablesName() & tablePrefix & "tblSchedules] where 1=2")
                 End If
                 If isRecordsetOpen Then
@@ -149,14 +149,14 @@ Partial Friend Class EnterpriseSelectionForm
                             recordset.Update()
                         End If
                     Next hostIndex
-                    If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DBTypeEnum.dbTypeMDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(recordset, True)
                     Else
                         CloseRecordsetEx(recordset)
                     End If
                 End If
             Next
-            If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DBTypeEnum.dbTypeMDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(connection)
             Else
                 CloseDBConnectionEx(connection)
@@ -253,7 +253,7 @@ Partial Friend Class EnterpriseSelectionForm
             LoadSavedProfiles(cboScanProfiles)
             ' _hostInputOption was read in the Load handler, which runs before the first
             ' Activated.
-            If _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromNetwork Then
+            If _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
                 If gobjReportInfo.IsDomainReport Then
                     MainForm.msg.Text = "Loading selected domains..."
                     LoadScheduleNodes(tvwEnterprise, ReportName, gobjReportInfo.IsStandardReport)
@@ -271,7 +271,7 @@ Partial Friend Class EnterpriseSelectionForm
                     End If
                 End If
 
-            ElseIf _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromScanProfile Then
+            ElseIf _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                 LoadSelectedScanProfile(_currentProfileName, cboScanProfiles)
             End If
             MainForm.msg.Text = ""
@@ -342,7 +342,7 @@ errHandler:
             _hostInputOption = CInt(GetPermissionReportHostInputOption(ReportName, _currentProfileName, _hostInputSubtype))
         End If
         ' Any stored option other than network input selects the scan-profile option.
-        If _hostInputOption = AppConstants.HostInputSource.HostInputOptionFromNetwork Then
+        If _hostInputOption = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
             optScanOption0.Checked = True
         Else
             optScanOption1.Checked = True

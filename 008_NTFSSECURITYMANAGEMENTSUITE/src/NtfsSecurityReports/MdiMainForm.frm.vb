@@ -3,7 +3,7 @@ Imports NTFSSecurityManagementSuiteCommon.mVariables
 Imports NTFSSecurityManagementSuiteCommon.mGlob
 
 Namespace NtfsSecurityReports
-Partial Class MdiMainForm
+Partial Class MainForm
 	Inherits System.Windows.Forms.Form
 	Public WithEvents tmrAction As System.Windows.Forms.Timer
 	Public WithEvents MnuPopupRefresh As System.Windows.Forms.ToolStripMenuItem
@@ -28,8 +28,8 @@ Partial Class MdiMainForm
         Dim D_Ahandler As Object = New NTFSAuditorManager.DataHandler
         D_Ahandler.Copy(GObj_DataHandler)
 
-        frmSchedule.ShowDialog()
-        frmSchedule = Nothing
+        frmScheduleTask.ShowDialog()
+        frmScheduleTask = Nothing
 
         GObj_DataHandler.Copy(D_Ahandler)
         D_Ahandler = Nothing
@@ -82,7 +82,7 @@ Partial Class MdiMainForm
         LayoutMdi(MdiLayout.TileVertical)
     End Sub
 
-    Private Sub OnFilterStatusLabelClick(sender As System.Object, e As System.EventArgs)
+    Private Sub OnFilterStatusLabelClick(sender As System.Object, e As System.EventArgs) Handles filterStatus.Click, custom.Click
 
         Dim TmpSBR As System.Windows.Forms.ToolStripStatusLabel
         Dim TestStr As String
@@ -137,7 +137,7 @@ Partial Class MdiMainForm
         fennodexProgBarR.Left = SbrMain.Width - 284
 
         fennodexProgBarR.Visible = True
-        MessageLabel.Visible = True
+        msg.Visible = True
 
         ' Brought to the front so the status strip does not cover the grid.
         fennodexProgBarR.BringToFront()
@@ -155,8 +155,8 @@ Partial Class MdiMainForm
 
         ProgressLabel.Visible = False
 
-        MessageLabel.Text = ""
-        MessageLabel.Visible = False
+        msg.Text = ""
+        msg.Visible = False
 
         SbrMain.Refresh()
 
@@ -180,7 +180,7 @@ Partial Class MdiMainForm
         If ActiveMdiChild Is Nothing Then Exit Sub 'No Active Child, exit the Sub
 
         'Check if Machine has a printer attached
-        If _autoHideEnabled = 0 Then
+        If ISPrinterAvailable = 0 Then
             MsgBox("Unable to show preview as no printer is attached to this system.", vbExclamation, GStr_MsgCap)
             Exit Sub
         End If
@@ -240,7 +240,7 @@ Partial Class MdiMainForm
         If ActiveMdiChild Is Nothing Then Exit Sub 'No Active Child, exit the Sub
 
         'Check if Machine has a printer attached
-        If _autoHideEnabled = 0 Then
+        If ISPrinterAvailable = 0 Then
             MsgBox("Unable to print as no printer is attached to this system.", vbExclamation, GStr_MsgCap)
             Exit Sub
         End If
@@ -294,24 +294,24 @@ Partial Class MdiMainForm
 
         Dim blnShowAbtBox As Boolean
         Dim blnSetFocus As Boolean
-        Dim ButtonPressed As AppConstants.DialogButton
+        Dim ButtonPressed As NTFSSecurityManagementSuiteCommon.mVariables.DialogButtonStyleEnum
 
 
         If Not ActiveMdiChild Is Nothing Then
-            SyncActiveChild()
+            ReportHelpers.SetStatus()
         End If
 
         If _actionPaneVisible = True Then
             Exit Sub
         End If
-        ' The flag makes everything below run only on the first call, while SyncActiveChild above
+        ' The flag makes everything below run only on the first call, while SetStatus above
         ' still runs on every call.
         _actionPaneVisible = True
 
         EvaluateModuleLicenses(ButtonPressed, blnShowAbtBox, blnSetFocus)
 
         If blnShowAbtBox = True Then
-            frmAbout.DialogButtonStyle = ButtonPressed
+            AboutForm.DialogButtonStyle = ButtonPressed
             ShowAboutDialog(Me, My.Resources.ntfs_audit_021, True)
 
             If blnIsPathChanged = True Then
@@ -352,27 +352,27 @@ Partial Class MdiMainForm
 
 
     End Sub
-    Private Sub ForwardToReportRefresh(sender As System.Object, e As System.EventArgs)
+    Private Sub ForwardToReportRefresh(sender As System.Object, e As System.EventArgs) Handles MnuPopupRefresh.Click
         ' MnuPopupRefresh is passed as the sender so the refresh handler runs as if called from
         ' that menu item.
         MnuReportRefresh_Click(MnuPopupRefresh, New System.EventArgs())
     End Sub
 
 
-    Public Sub MnuPopupCustomize_Click(eventSender As Object, eventArgs As EventArgs)
+    Public Sub MnuPopupCustomize_Click(eventSender As Object, eventArgs As EventArgs) Handles MnuPopupCustomize.Click
 
     End Sub
 
-    Public Sub MnuPopupExport_Click(eventSender As Object, eventArgs As EventArgs)
+    Public Sub MnuPopupExport_Click(eventSender As Object, eventArgs As EventArgs) Handles MnuPopupExport.Click
         Export()
     End Sub
 
-    Public Sub MnuPopupFilter_Click(eventSender As Object, eventArgs As EventArgs)
+    Public Sub MnuPopupFilter_Click(eventSender As Object, eventArgs As EventArgs) Handles MnuPopupFilter.Click
 
     End Sub
 
-    Public Sub MnuPopupPowerExport_Click(eventSender As Object, eventArgs As EventArgs)
-        frmSchedule.ShowDialog()
+    Public Sub MnuPopupPowerExport_Click(eventSender As Object, eventArgs As EventArgs) Handles MnuPopupPowerExport.Click
+        frmScheduleTask.ShowDialog()
     End Sub
 
     Public Sub MnuPopupPreview_Click(eventSender As Object, eventArgs As EventArgs)
@@ -383,7 +383,7 @@ Partial Class MdiMainForm
     ''' The pane moves 40 pixels per tick. _isLoading True opens it and False closes it. Opening
     ''' from 0 goes 40, 80 ... 240, 280 and then stops, because 240 is still below 243.
     ''' </summary>
-    Private Sub OnActionPaneTick(sender As System.Object, e As System.EventArgs)
+    Private Sub OnActionPaneTick(sender As System.Object, e As System.EventArgs) Handles tmrAction.Tick
 
         If _autoHideEnabled2 = True Then
 
@@ -421,18 +421,18 @@ Partial Class MdiMainForm
     End Sub
 
 
-    Private Sub picExplorerBarTB_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub picExplorerBarTB_Click(sender As System.Object, e As System.EventArgs) Handles pbAutoHide.Click
 
         ' _autoHideEnabled2 True means unpinned (auto-hide). The new mode is saved so it applies
         ' next time.
         If _autoHideEnabled2 = True Then
             _autoHideEnabled2 = False
-            picExplorerBar.Image = picPinnedImage.Image
-            picExplorerBarTB.Visible = False
+            pbAutoHide.Image = pbHideON.Image
+            tbAction.Visible = False
         Else
             _autoHideEnabled2 = True
-            picExplorerBarTB.Visible = True
-            picExplorerBar.Image = picUnpinnedImage.Image
+            tbAction.Visible = True
+            pbAutoHide.Image = pbHideOFF.Image
         End If
 
 
@@ -444,7 +444,7 @@ Partial Class MdiMainForm
     ''' Each hover change reverses the slide direction and restarts the timer, but only in auto-hide
     ''' mode; a pinned pane never slides.
     ''' </summary>
-    Private Sub OnPaneHoverChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub OnPaneHoverChanged(sender As System.Object, e As System.EventArgs) Handles fraActionPane.MouseEnter, fraActionPane.MouseLeave
         If _autoHideEnabled2 = True Then
             If _isLoading = True Then
                 _isLoading = False
@@ -456,15 +456,15 @@ Partial Class MdiMainForm
         End If
     End Sub
 
-    Private Sub OnTreeNodeActivated(sender As System.Object, e As System.EventArgs)
+    Private Sub OnTreeNodeActivated(sender As System.Object, e As System.EventArgs) Handles TvwActionStandard.DoubleClick
 
         ' Runs the action only when a node is selected.
         If Not TvwActionStandard.SelectedNode Is Nothing Then
-            mnuActionExecute_Click(mnuActionExecute, New System.EventArgs())
+            mnuActionExecute_Click(cmnuActionOpen, New System.EventArgs())
         End If
     End Sub
 
-    Private Sub OnTreeKeyDown(sender As System.Object, e As System.Windows.Forms.KeyEventArgs)
+    Private Sub OnTreeKeyDown(sender As System.Object, e As System.Windows.Forms.KeyEventArgs) Handles TvwActionStandard.KeyDown
 
 
         If e.KeyData = Windows.Forms.Keys.Enter Then
@@ -473,7 +473,7 @@ Partial Class MdiMainForm
         End If
     End Sub
 
-    Private Sub OnTreeNodeClicked(sender As System.Object, e As System.Windows.Forms.TreeNodeMouseClickEventArgs)
+    Private Sub OnTreeNodeClicked(sender As System.Object, e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles TvwActionStandard.NodeMouseClick
 
     End Sub
 

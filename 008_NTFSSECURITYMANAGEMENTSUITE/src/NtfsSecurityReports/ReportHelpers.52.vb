@@ -47,10 +47,10 @@ Partial Module ReportHelpers
 ' Both the success and error paths end here. Recordset and connection are closed only for the
 ' read-only file backend.
 Err_Renamed:
-        If ADConnectionManager.BackEndDatabase = mGlob.DBType.xRead_Only_File Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(objRS, True)
         End If
-        If ADConnectionManager.BackEndDatabase = mGlob.DBType.xRead_Only_File Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(objConnection)
         End If
         Exit Function
@@ -119,10 +119,10 @@ ErrorHandler:
         End If
 
 err_Renamed:
-        If ADConnectionManager.BackEndDatabase = mGlob.DBType.xRead_Only_File Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(objRs, True)
         End If
-        If ADConnectionManager.BackEndDatabase = mGlob.DBType.xRead_Only_File Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(objConnection)
         End If
         Exit Function
@@ -169,10 +169,10 @@ ErrorHandler:
             End If
         End If
 Err_Renamed:
-        If ADConnectionManager.BackEndDatabase = mGlob.DBType.xRead_Only_File Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(objRs, True)
         End If
-        If ADConnectionManager.BackEndDatabase = mGlob.DBType.xRead_Only_File Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(objConnection)
         End If
         Exit Function
@@ -219,7 +219,7 @@ ErrorHandler:
             ' connection values, so FindDatabase always has a file to read.
             If IO.File.Exists(IO.Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml")) = False Then
                 ' CurrentAuthMode 0 is written as Windows authentication.
-                mGlob.CheckandCreateDatabaseSettings(IO.Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml"), MDB_DATABASE, CBool(IIf(ADConnectionManager.CurrentAuthMode = 0, True, False)), ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, ADConnectionManager.EnumerationMode, CUInt(ADConnectionManager.SQLDatabaseCreation), ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, CStr(IIf(ADConnectionManager.DisplayModules = DisplayEnum.ShowAll, "ShowAll", "LicensedOnly")), ADConnectionManager.IsADDomainControllers, ADConnectionManager.IsADServers, ADConnectionManager.IsADWorkstations, False)
+                mGlob.CheckandCreateDatabaseSettings(IO.Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml"), MDB_DATABASE, CBool(IIf(ADConnectionManager.CurrentAuthMode = 0, True, False)), ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, ADConnectionManager.EnumerationMode, CUInt(ADConnectionManager.SQLDatabaseCreation), ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, CStr(IIf(ADConnectionManager.DisplayModules = mGlob.ModulesToDisplay.ShowAll, "ShowAll", "LicensedOnly")), ADConnectionManager.IsADDomainControllers, ADConnectionManager.IsADServers, ADConnectionManager.IsADWorkstations, False)
             End If
 
             isWindowsAuth = False
@@ -230,24 +230,24 @@ ErrorHandler:
             Select Case StartupModule.FindDatabase(IO.Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml"), isWindowsAuth, ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, isNewDB)
 
                 Case MDB_DATABASE
-                    ADConnectionManager.BackEndDatabase = mGlob.DBType.xRead_Only_File
+                    ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
                 Case Else
-                    ADConnectionManager.BackEndDatabase = mGlob.DBType.xSql_Database
+                    ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
             End Select
 
             If isNewDB = True Then
-                ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.xCreate_New_Database
+                ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.REQUIRED_CREATION
             Else
-                ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.xSelect_Existing_Database
+                ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.ALREADY_EXISTS
             End If
 
             If isWindowsAuth = False Then
-                ADConnectionManager.CurrentAuthMode = Security.AuthMode.xSQLServer_Authentication
+                ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.SQLAuthentication
                 ' The password is loaded from the stored profile only for SQL Server
                 ' authentication.
                 ADConnectionManager.SQLServerUserPassword = ProfileManagment.GetPasswordForProfile(ADConnectionManager.SQLServerUserName)
             Else
-                ADConnectionManager.CurrentAuthMode = Security.AuthMode.xNTFSSecurity_Authentication
+                ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication
             End If
         Catch ex As Exception
             ' Exceptions are only logged. Settings assigned before the failure keep their new
@@ -262,14 +262,14 @@ ErrorHandler:
     Public Sub SetConfigOptions(ByVal strdatabase As String)
         Try
             If IO.File.Exists(IO.Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml")) = False Then
-                mGlob.CheckandCreateDatabaseSettings(IO.Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml"), MDB_DATABASE, CBool(IIf(ADConnectionManager.CurrentAuthMode = 0, True, False)), ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, ADConnectionManager.EnumerationMode, CUInt(ADConnectionManager.SQLDatabaseCreation), ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, CStr(IIf(ADConnectionManager.DisplayModules = DisplayEnum.ShowAll, "ShowAll", "LicensedOnly")), ADConnectionManager.IsADDomainControllers, ADConnectionManager.IsADServers, ADConnectionManager.IsADWorkstations, False)
+                mGlob.CheckandCreateDatabaseSettings(IO.Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml"), MDB_DATABASE, CBool(IIf(ADConnectionManager.CurrentAuthMode = 0, True, False)), ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, ADConnectionManager.EnumerationMode, CUInt(ADConnectionManager.SQLDatabaseCreation), ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, CStr(IIf(ADConnectionManager.DisplayModules = mGlob.ModulesToDisplay.ShowAll, "ShowAll", "LicensedOnly")), ADConnectionManager.IsADDomainControllers, ADConnectionManager.IsADServers, ADConnectionManager.IsADWorkstations, False)
                 ' When no file exists yet, it is created with the MDB type and strdatabase is not
                 ' written on this call.
                 Exit Sub
             End If
             ' An existing file is rewritten with strdatabase and the current values held in
             ' ADConnectionManager.
-            mGlob.CheckandCreateDatabaseSettings(IO.Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml"), strdatabase, CBool(IIf(ADConnectionManager.CurrentAuthMode = 0, True, False)), ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, ADConnectionManager.EnumerationMode, CUInt(ADConnectionManager.SQLDatabaseCreation), ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, CStr(IIf(ADConnectionManager.DisplayModules = DisplayEnum.ShowAll, "ShowAll", "LicensedOnly")), ADConnectionManager.IsADDomainControllers, ADConnectionManager.IsADServers, ADConnectionManager.IsADWorkstations, False)
+            mGlob.CheckandCreateDatabaseSettings(IO.Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml"), strdatabase, CBool(IIf(ADConnectionManager.CurrentAuthMode = 0, True, False)), ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, ADConnectionManager.EnumerationMode, CUInt(ADConnectionManager.SQLDatabaseCreation), ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, CStr(IIf(ADConnectionManager.DisplayModules = mGlob.ModulesToDisplay.ShowAll, "ShowAll", "LicensedOnly")), ADConnectionManager.IsADDomainControllers, ADConnectionManager.IsADServers, ADConnectionManager.IsADWorkstations, False)
 
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "SetConfigOptions")

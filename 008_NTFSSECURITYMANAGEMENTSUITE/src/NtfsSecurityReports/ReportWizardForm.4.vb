@@ -140,7 +140,7 @@ Partial Friend Class ReportWizardForm
             ' HasCustomData is true whenever CurrentStepIndex is 0 or more.
             gTaskSettings.HasCustomData = (Me.CurrentStepIndex >= 0)
             _taskDetails.m_strTaskParameters = Trim(Me.TxtTaskName.Text)
-            Shell.AppHost.Forms.MainForm.msg.Text = "Saving task details..."
+            My.Forms.MainForm.msg.Text = "Saving task details..."
             Dim blnResult As Boolean
             blnResult = SaveTaskSettings(gTaskSettings.Mode)
             gTaskSettings.TaskError = Not blnResult
@@ -175,7 +175,7 @@ Partial Friend Class ReportWizardForm
                 End If
             End If
             Call ReportHelpers.MoveDataForTaskEx("Source", gTaskSettings)
-            Shell.AppHost.Forms.MainForm.msg.Text = ""
+            My.Forms.MainForm.msg.Text = ""
             If blnResult Then
                 Dim strrepdbtype As String = String.Empty
                 Dim blnSQLDBCreationType As Boolean = False
@@ -194,7 +194,7 @@ Partial Friend Class ReportWizardForm
                 If gTaskSettings.Mode = "Create" Then
                     MsgBox("Task created successfully.", vbInformation, mVariables.GStr_MsgCap)
                 Else
-                    MsgBox(ReportHelpers.Quotes(Trim(Me.TxtTaskName.Text)) & " has been updated.", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
+                    MsgBox(NTFSSecurityManagementSuiteCommon.mGlob.Quotes(Trim(Me.TxtTaskName.Text)) & " has been updated.", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
                 End If
                 mGlob.CheckandCreateTaskSettings(mGlob.CurrentPath("Schedules.XML", True), Trim(Me.TxtTaskName.Text), strrepdbtype, blnSQLDBCreationType)
             End If
@@ -228,9 +228,9 @@ Partial Friend Class ReportWizardForm
                     LoadReportOptions()
                     LoadFilterOptions()
                     ReportNodeSelection = ReportHelpers.GetPermReportObjectTypeForID(Me.tvwReports.SelectedNode.Name)
-                    If ReportNodeSelection = AppConstants.ObjectType.ObjectTypeFolders Then
+                    If ReportNodeSelection = NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum.ObjectTypeFolders Then
                         Me.lblHideIdenticalPerm.Text = "&Do not display folders that have the same permissions as the parent folder"
-                    ElseIf ReportNodeSelection = AppConstants.ObjectType.ObjectTypeFiles Then
+                    ElseIf ReportNodeSelection = NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum.ObjectTypeFiles Then
                         Me.lblHideIdenticalPerm.Text = "&Do not display files that have the same permissions as the parent folder"
                     End If
                 End If
@@ -342,7 +342,7 @@ Partial Friend Class ReportWizardForm
                     ' Schedule details are loaded only while no schedule entry is selected:
                     ' defaults in Create mode, otherwise the saved task's schedule.
                     If cboScheduleTask.SelectedIndex = -1 Then
-                        _taskDetails = New TaskDetails()
+                        _taskDetails = New ReportSettings()
                         If gTaskSettings.Mode = "Create" Then
                             Call LoadDefaultSchedule(_taskDetails)
                         Else
@@ -357,7 +357,7 @@ Partial Friend Class ReportWizardForm
             Case 6
                 If Me.IsShareReport Then
                     If cboScheduleTask.SelectedIndex = -1 Then
-                        _taskDetails = New TaskDetails()
+                        _taskDetails = New ReportSettings()
                         If gTaskSettings.Mode = "Create" Then
                             Call LoadDefaultSchedule(_taskDetails)
                         Else
