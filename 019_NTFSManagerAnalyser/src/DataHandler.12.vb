@@ -250,10 +250,10 @@ Partial Public Class DataHandler
 			' argument and the newer one as the second. tblScheduleMast is passed to both
 			' Change_SchedReports and Change_ManagerSchedReports.
 			If bIsScheduleMain = True Then
-				Change_ScanOptions(sFile, "tblDomScanOption", "tblDomainScanOption")
-				Change_SummaryHostList(sFile, "tblDomSummaryHostsList", "tblDomainSummaryHostsList")
-				Change_SchedReports(sFile, "tblScheduleMast", "tblScheduledReports")
-				Change_ManagerSchedReports(sFile, "tblScheduleMast", "tblManagerScheduledReports")
+				MoveDomainScanSettingsToNewTable(sFile, "tblDomScanOption", "tblDomainScanOption")
+				MoveHostScanSettingsToNewTable(sFile, "tblDomSummaryHostsList", "tblDomainSummaryHostsList")
+				UpgradeOldScheduleEntries(sFile, "tblScheduleMast", "tblScheduledReports")
+				UpgradeSchedule(sFile, "tblScheduleMast", "tblManagerScheduledReports")
 				
 				
 				' This part only runs during the one-time migration. If it ran on every start, the

@@ -14,7 +14,7 @@ Partial Public Class DataHandler
         Try
             ' This call runs before the connection is opened and the emptiness check is made, so
             ' the check on the next step sees the table as this call leaves it.
-            Call mADO.RemoveData_MetaBase("tblPrimaryKeyList", mGlob.CurrentPath("Archive.src", True), "")
+            Call mGlob.Zap("tblPrimaryKeyList", mGlob.CurrentPath("Archive.src", True), "")
 
             ' CreateObject needs ADO registered on the machine. If it is not, the exception goes
             ' to the Catch block, and nothing is seeded.
@@ -25,7 +25,7 @@ Partial Public Class DataHandler
                 ' recordset means the table has no rows. An existing or partially filled table is
                 ' never added to, so rows are not duplicated on later runs. AndAlso skips the
                 ' EOF/BOF read when the recordset failed to open.
-                If mGlob.OpenRecordSet(objRst, "Select * from tblPrimaryKeyList", objConn, enuCursorType.adOpenForwardOnly, enuLockType.adLockOptimistic, enuCursorLocation.adUseServer) AndAlso ((objRst.EOF) And (objRst.bof)) Then
+                If mGlob.OpenRecordSet(objRst, "Select * from tblPrimaryKeyList", objConn, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic, mGlob.CursorLocationEnum.adUseServer) AndAlso ((objRst.EOF) And (objRst.bof)) Then
                     ' Each insert gives its values by position: report name, report type, then ten
                     ' key column slots, with '' marking an unused slot. There is no column list,
                     ' so the table must keep exactly twelve columns in this order, and adding or

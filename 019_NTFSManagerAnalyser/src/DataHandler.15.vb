@@ -231,9 +231,9 @@ Partial Public Class DataHandler
                     ' stored rows match the newer text. Only rows holding the exact old strings
                     ' change.
                     cn.execute("Update [" & temp & "tblcriteria1] set criteria1 = " & _
-                    Globals.Utilities.Quotes("OS type (e.g. Windows 2000 Server)") & " where criteria1 = " & Globals.Utilities.Quotes("OS type (ex: Windows 2000 Server)"), , 128)
+                    mGlob.Quotes("OS type (e.g. Windows 2000 Server)") & " where criteria1 = " & mGlob.Quotes("OS type (ex: Windows 2000 Server)"), , 128)
                     cn.execute("update [" & temp & "tblcriteria1] set criteria1 = " & _
-                    Globals.Utilities.Quotes("Server type (e.g. Domain Controller, Member Server)") & " where criteria1 = " & Globals.Utilities.Quotes("Server type (ex: Domain Controller, Member Server)"), , 128)
+                    mGlob.Quotes("Server type (e.g. Domain Controller, Member Server)") & " where criteria1 = " & mGlob.Quotes("Server type (ex: Domain Controller, Member Server)"), , 128)
 
                 Else
                     ' This widening runs only when no migration took place. A table just created

@@ -42,7 +42,7 @@ Partial Public Class DataHandler
                             lclRS1.Update()
                             ' Keeps the first printer seen so the default rows below can reuse it.
                             ' It stays empty if no copied row has one.
-                            If Utilities.General.ISEmpty(strPrinter) Then strPrinter = lclRS("Printer").value
+                            If mGlob.ISEmpty(strPrinter) Then strPrinter = lclRS("Printer").value
                             lclRS.MoveNext()
                         End While
                         lclRS1.Close()

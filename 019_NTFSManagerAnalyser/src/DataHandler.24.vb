@@ -132,7 +132,7 @@ Partial Public Class DataHandler
 
         ' Only a non-empty name gets the computer suffix. For example, on computer PC01 the name
         ' becomes the base name followed by "-PC01".
-        If Not String.IsNullOrEmpty(SingleSQLDbName) AndAlso ADConnectionManager.SQLDatabaseCreation = NTFSSecurityManagementSuiteCommon.mGlob.SQLDatabaseCreation.ComputerName Then
+        If Not String.IsNullOrEmpty(SingleSQLDbName) AndAlso ADConnectionManager.SQLDatabaseCreation = NTFSSecurityManagementSuiteCommon.mGlob.SQLDatabaseCreation.MultipleDB Then
             SingleSQLDbName = SingleSQLDbName & "-" & My.Computer.Name
         End If
     End Function

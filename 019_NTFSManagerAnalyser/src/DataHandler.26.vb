@@ -61,7 +61,7 @@ CreateFile:
         ' True only after all the Create Table statements for the case have run.
         lFlag1 = False
         ' Nothing is opened or created when CreateMDB returns False.
-        If Not MdbUtil.CreateMDB(AStr_dbName) Then
+        If Not CreateMDB(AStr_dbName) Then
             Return lFlag1
         End If
         ' AConnection is an Object made through CreateObject, so every call on it is late bound.

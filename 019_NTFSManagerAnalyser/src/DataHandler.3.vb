@@ -52,7 +52,7 @@ Partial Public Class DataHandler
 				If Not objRecordSet2.eof Then
 					' The domain list is generated only when at least one "All" row exists and
 					' tblDomains is empty.
-					If Not mGlob.HasData("Select * from tblDomains", DbName("DomainList")) Then GenerateDataFiles(True)
+					If Not mGlob.HasData("Select * from tblDomains", DbName("DomainList")) Then DeleteDomain(True)
 				End If
 				Do While Not objRecordSet2.eof
 					Dim strDName As String = Nothing, strSName As String = Nothing, strLevel As String = Nothing, strTaskName As String = Nothing

@@ -41,7 +41,7 @@ Partial Public Class DataHandler
 
                     ' CheckFieldOrTables receives the path, not the open connection, and runs
                     ' while this connection is still open on the same file.
-                    Call CheckFieldOrTables(lstr_ADCName, AStr_Resource)
+                    Call CreateOrUpdateTable(lstr_ADCName, AStr_Resource)
 
                     Select Case AStr_Resource
                         ' Only these five of the eight checked resources can return early. For an
@@ -55,7 +55,7 @@ Partial Public Class DataHandler
                             If Len(Trim(Dir(lstr_ADCName))) Then
                                 ' This runs only on an existing Filter-group file, which skips
                                 ' every Create statement below.
-                                CheckPrimaryKeyTable(lobj_DAO)
+                                RegisterPrimaryKeys(lobj_DAO)
                                 lobj_DAO.Close()
                                 lobj_DAO = Nothing
                                 Exit Function
@@ -72,13 +72,13 @@ Partial Public Class DataHandler
         ' The CreateMDB result decides what happens next. False leads to the two repair cases
         ' below and a False return. True leads to the full table set for the resource on a new
         ' connection.
-        If GlobalModule.MdbCreator.CreateMDB(lstr_ADCName) = False Then
+        If CreateMDB(lstr_ADCName) = False Then
             ' Both name tests ignore case, unlike the Select Case matches above and below.
             If String.Equals("Permission Manager", AStr_Resource, StringComparison.InvariantCultureIgnoreCase) Then
                 ' For Permission Manager, when CreateMDB returns False,
                 ' GrantPermissionMakeDefaultTables handles table setup and receives only the path.
                 GrantPermissionMakeDefaultTables(lstr_ADCName)
-            ElseIf String.Equals("ViewReport", AStr_Resource, StringComparison.InvariantCultureIgnoreCase) And Not CheckCAPDBTables(lstr_ADCName, "tblCAPHistory") Then
+            ElseIf String.Equals("ViewReport", AStr_Resource, StringComparison.InvariantCultureIgnoreCase) And Not F_TableExists(lstr_ADCName, "tblCAPHistory") Then
                 lobj_DAO = CreateObject("ADODB.Connection")
                 lobj_DAO.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & lstr_ADCName)
 
@@ -243,7 +243,7 @@ Partial Public Class DataHandler
                     ' CheckPrimaryKeyTable gets the connection before tblPrimaryKeyList is created
                     ' here. If the table is already present, the Create that follows fails and is
                     ' skipped, so the existing layout is kept.
-                    CheckPrimaryKeyTable(lobj_DAO)
+                    RegisterPrimaryKeys(lobj_DAO)
 
                     ' This table has seven key columns. The Archive case builds tblPrimaryKeyList
                     ' with ten, so only a file from that case has Key8 to Key10.

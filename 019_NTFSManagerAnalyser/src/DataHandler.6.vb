@@ -19,7 +19,7 @@ Partial Public Class DataHandler
 
         If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             oRS = CreateObject("ADODB.Recordset")
-            oRS.Open("Select * from [tblTipSetting]", oConn, adOpenForwardOnly, adLockOptimistic)
+            oRS.Open("Select * from [tblTipSetting]", oConn, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic)
         Else
             NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(oConn, oRS, "Select * from [tblTipSetting]")
         End If
@@ -32,7 +32,7 @@ Partial Public Class DataHandler
         oRS.Close()
 
         If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-            oRS.Open("Select * from [tblCustomPropertySettings]", oConn, adOpenForwardOnly, adLockOptimistic)
+            oRS.Open("Select * from [tblCustomPropertySettings]", oConn, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic)
         Else
             NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(oConn, oRS, "Select * from tblCustomPropertySettings")
         End If

@@ -102,7 +102,7 @@ ErrHandler:
             CreateMDBStruct = False
             Exit Function
         Else
-            If Not GObj_Common.CreateMDB(lstrFilePath) Then
+            If Not CreateMDB(lstrFilePath) Then
                 CreateMDBStruct = False
                 Exit Function
             End If
@@ -198,7 +198,7 @@ ErrHandler1:
         End If
         ' Print writes no line break, so the title, product and date share one line. Every cell
         ' carries a trailing comma.
-        Print(shttextfileid, GObj_Common.DoubleQuotes(DisplayTab) & ",")
+        Print(shttextfileid, DoubleQuotes(DisplayTab) & ",")
         Print(shttextfileid, "Pelvera NTFS Security Management Suite" & Space(1) & "v2.4" & ",")
         PrintLine(shttextfileid, Now & ",")
         PrintLine(shttextfileid, "")
@@ -300,15 +300,15 @@ ErrHandler:
         End If
         Select Case Gstr_ExportFormat
             Case "CSV"
-                lblnExportStatus = ExportToText(ABlnFullVersion)
+                lblnExportStatus = F_ExportInCsvFile(ABlnFullVersion)
             Case "MDB"
-                lblnExportStatus = ExportToMDB(ABlnFullVersion)
+                lblnExportStatus = ExportAsADO(ABlnFullVersion)
             Case "XML"
-                lblnExportStatus = ExportToXml(ABlnFullVersion)
+                lblnExportStatus = F_ExportInXmlFile(ABlnFullVersion)
             ' Any format other than CSV, MDB or XML goes to the HTML writer, although OpenExport
             ' returns False for such a format.
             Case Else
-                lblnExportStatus = ExportToHTML(ABlnFullVersion)
+                lblnExportStatus = ExportAsHTML(ABlnFullVersion)
         End Select
 
         Export = lblnExportStatus

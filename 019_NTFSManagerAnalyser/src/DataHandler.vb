@@ -154,7 +154,7 @@ DisplayTab_Error:
             TaskRecordSet = CreateObject("ADODB.Recordset")
             'adUseClient
             TaskRecordSet.CursorLocation = 3
-            ' 0 and 1 are adOpenForwardOnly and adLockReadOnly, so each pass reads its rows once,
+            ' 0 and 1 are mGlob.CursorTypeEnum.adOpenForwardOnly and adLockReadOnly, so each pass reads its rows once,
             ' in order.
             TaskRecordSet.Open("Select [TaskName], [Domain Name], [Option Number] from " & Sourcedatabase & " Where [TaskName] = " & Quotes("summary") & " And [Option Number] = " & 0, ConnectRs, 0, 1)
             While Not TaskRecordSet.EOF

@@ -1,0 +1,49 @@
+Imports NTFSSecurityManagementSuiteCommon
+
+Partial Public Class DataHandler
+
+    ''' <summary>
+    ''' Creates an empty local database file. False when it cannot be created, an existing file
+    ''' included.
+    ''' </summary>
+    Private Function CreateMDB(ByVal AStr_Path As String) As Boolean
+        On Error GoTo L0
+        CreateMDB = True
+        Dim AObj_DAT As Object = CreateObject("ADOX.Catalog")
+        AObj_DAT.Create("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & AStr_Path)
+        AObj_DAT = Nothing
+        Exit Function
+L0:
+        CreateMDB = False
+    End Function
+
+    ''' <summary>
+    ''' The text in double quotes, with any double quote inside doubled, as a CSV field.
+    ''' </summary>
+    Private Function DoubleQuotes(ByVal Data As Object) As String
+        Return Chr(34) & Replace(CStr(Data), Chr(34), Chr(34) & Chr(34)) & Chr(34)
+    End Function
+
+    ''' <summary>
+    ''' True when the column can be selected from the table in the local database file. The table
+    ''' name may come with or without brackets.
+    ''' </summary>
+    Private Function CheckFieldExists(ByVal strDbPath As String, ByVal strTable As String, ByVal strField As String) As Boolean
+        Dim objConn As Object = Nothing
+        Dim objRs As Object = Nothing
+        CheckFieldExists = False
+        Try
+            If Not strTable.StartsWith("[") Then strTable = "[" & strTable & "]"
+            objConn = CreateObject("ADODB.Connection")
+            If mGlob.OpenConnection(objConn, strDbPath) Then
+                CheckFieldExists = mGlob.OpenRecordSet(objRs, "Select " & strField & " from " & strTable & " where 1=2", objConn, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
+            End If
+        Catch ex As Exception
+            CheckFieldExists = False
+        Finally
+            If objRs IsNot Nothing Then mGlob.CloseRecordset(objRs)
+            If objConn IsNot Nothing Then mGlob.CloseConnection(objConn)
+        End Try
+    End Function
+
+End Class
