@@ -53,6 +53,8 @@ Public Class ManagerTests
         Assert.Equal(New List(Of String) From {mShare}, objManager.SharedFolderList)
         Assert.Equal(New List(Of String) From {"Everyone"}, objManager.SelectedAccounts)
         Assert.True(objManager.IsGrantActive)
+        ' The manager's status lines land in the dialog's text boxes the analyser handed over.
+        Assert.Equal("Current folder: " & mShare, objManager.PermissionReportFolderTexboxORG.Text)
         Assert.Equal("This folder, subfolders and files", objManager.SelectedApplyonto)
         Assert.False(objInfo.IsErrorFreeStatus)
         Assert.Contains("Operation is not supported on this platform.", objInfo.ErrorDescription)

@@ -117,21 +117,21 @@ Partial Public Class PermissionManager
     Public Function SetStausTextnew(ByVal Foldertext As String, ByVal Processingtext As String, ByVal ProcessingTaskname As String, ByVal uitext As String) As Boolean
         Try
             ' Nothing is shown unless all three status boxes are set.
-            If Not _StatusTextBox1 Is Nothing AndAlso Not _StatusTextBox2 Is Nothing AndAlso Not _StatusTextBox3 Is Nothing Then
+            If Not _permissionReportFolderTextbox Is Nothing AndAlso Not _permissionReportFolderProcessingTextbox Is Nothing AndAlso Not _permissionReportProcessingTaskName Is Nothing Then
                 ' A non-empty uitext replaces only the third box and leaves the folder and
                 ' processing lines as they were.
                 If Not uitext = "" Then
-                    _StatusTextBox3.Text = uitext
+                    _permissionReportProcessingTaskName.Text = uitext
                 Else
-                    _StatusTextBox1.Text = ""
-                    _StatusTextBox1.Text = "Current folder: " & Foldertext
+                    _permissionReportFolderTextbox.Text = ""
+                    _permissionReportFolderTextbox.Text = "Current folder: " & Foldertext
                     ' An empty Processingtext leaves the previous processing line in place.
                     If Not String.Equals(Processingtext, String.Empty, StringComparison.InvariantCultureIgnoreCase) Then
-                        _StatusTextBox2.Text = ""
-                        _StatusTextBox2.Text = "Currently processing: " & Processingtext
+                        _permissionReportFolderProcessingTextbox.Text = ""
+                        _permissionReportFolderProcessingTextbox.Text = "Currently processing: " & Processingtext
                     End If
-                    _StatusTextBox3.Text = ""
-                    _StatusTextBox3.Text = ProcessingTaskname
+                    _permissionReportProcessingTaskName.Text = ""
+                    _permissionReportProcessingTaskName.Text = ProcessingTaskname
                 End If
             End If
         Catch ex As Exception
