@@ -46,4 +46,14 @@ L0:
         End Try
     End Function
 
+    ''' <summary>
+    ''' Creates the archive list and history tables the open file lacks; tables already there keep
+    ''' their layout.
+    ''' </summary>
+    Private Sub CheckArchiveTable(ByRef objConn As Object)
+        On Error Resume Next
+        objConn.execute("Create table [tblArchiveList] ([ArchiveName] Text(255),[ReportName] Text(255),[ServerReportName] Text(255),[ExportPath] Text(255),[ReportCategory] Text(255),[ArchivedDate] Text(255),[ArchivedTime] Text(255))", , 128S)
+        objConn.execute("Create table [tblArchiveHistory] ([ArchiveName] Text(255),[ServerReportName] Text(255),[ExportPath] Text(255),[ReportName] Text(255),[ReportCategory] Text(255))", , 128S)
+    End Sub
+
 End Class

@@ -77,7 +77,7 @@ Partial Public Class DataHandler
             If String.Equals("Permission Manager", AStr_Resource, StringComparison.InvariantCultureIgnoreCase) Then
                 ' For Permission Manager, when CreateMDB returns False,
                 ' GrantPermissionMakeDefaultTables handles table setup and receives only the path.
-                GrantPermissionMakeDefaultTables(lstr_ADCName)
+                CreateNTFSManagerAnalyser(lstr_ADCName)
             ElseIf String.Equals("ViewReport", AStr_Resource, StringComparison.InvariantCultureIgnoreCase) And Not F_TableExists(lstr_ADCName, "tblCAPHistory") Then
                 lobj_DAO = CreateObject("ADODB.Connection")
                 lobj_DAO.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & lstr_ADCName)
