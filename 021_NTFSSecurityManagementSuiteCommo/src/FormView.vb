@@ -35,6 +35,7 @@ Namespace Global.Pelvera.Windows.Application.UI
         Public Property Title As String = String.Empty
         Public Property Description As String = String.Empty
         Public Property IsDirty As Boolean
+        Public Property Navigator As NavigatorBase
 
         Public Overridable Shadows Function Validate() As Boolean
             Return True
@@ -112,6 +113,20 @@ Namespace Global.Pelvera.Windows.Application.UI
             End Get
         End Property
 
+        Public ReadOnly Property NextViewName As String
+            Get
+                If mCurrent Is Nothing OrElse mCurrent.Next Is Nothing Then Return String.Empty
+                Return mCurrent.Next.Value
+            End Get
+        End Property
+
+        Public ReadOnly Property PreviousViewName As String
+            Get
+                If mCurrent Is Nothing OrElse mCurrent.Previous Is Nothing Then Return String.Empty
+                Return mCurrent.Previous.Value
+            End Get
+        End Property
+
         Public Sub Start()
             ViewNames.Clear()
             Initialize()
@@ -135,6 +150,7 @@ Namespace Global.Pelvera.Windows.Application.UI
             mContainer.Controls.Clear()
             mCurrent = objNode
             Dim objView As FormView = View(objNode.Value)
+            objView.Navigator = Me
             objView.Dock = DockStyle.Fill
             mContainer.Controls.Add(objView)
             objView.Load()
