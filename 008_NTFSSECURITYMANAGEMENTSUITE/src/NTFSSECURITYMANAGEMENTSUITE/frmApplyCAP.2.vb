@@ -518,14 +518,7 @@ L_All_Set:
                         ' ByRef parameters cannot be used inside a lambda in VB, so the grid and
                         ' the path are copied to locals first. strDomainName is ByVal and is
                         ' captured directly.
-                        lvwList.Invoke(New MethodInvoker(Sub()
-                                                             myRowIndex = objGrid.Rows.Add()
-                                                             objGrid.Rows(myRowIndex).Cells(0).Value = strRowValue
-                                                             objGrid.Rows(myRowIndex).Cells(1).Value = strDomainName
-                                                             objGrid.Rows(myRowIndex).Cells(2).Value = "Remove"
-                                                             objGrid.Rows(myRowIndex).Cells(2).Style.ForeColor = Color.Blue
-                                                             objGrid.Rows(myRowIndex).Cells(2).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
-                                                         End Sub))
+                        lvwList.Invoke(New Action(Of DataGridView, String, String)(AddressOf AddRemovableRow), objGrid, strRowValue, strDomainName)
 
                     Else
                         myRowIndex = lvwList.Rows.Add()
@@ -555,14 +548,7 @@ L_All_Set:
 
                             objGrid = lvwList
                             strRowValue = strValue
-                            lvwList.Invoke(New MethodInvoker(Sub()
-                                                                 myRowIndex = objGrid.Rows.Add()
-                                                                 objGrid.Rows(myRowIndex).Cells(0).Value = strRowValue
-                                                                 objGrid.Rows(myRowIndex).Cells(1).Value = strDomainName
-                                                                 objGrid.Rows(myRowIndex).Cells(2).Value = "Remove"
-                                                                 objGrid.Rows(myRowIndex).Cells(2).Style.ForeColor = Color.Blue
-                                                                 objGrid.Rows(myRowIndex).Cells(2).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
-                                                             End Sub))
+                            lvwList.Invoke(New Action(Of DataGridView, String, String)(AddressOf AddRemovableRow), objGrid, strRowValue, strDomainName)
 
                         Else
                             myRowIndex = lvwList.Rows.Add()
@@ -677,6 +663,16 @@ L_All_Set:
     End Sub
 
 #End Region
+
+    ''' <summary>Adds a row (value, second column, blue "Remove" link) to the grid; run through Invoke from other threads.</summary>
+    Private Sub AddRemovableRow(ByVal objGrid As DataGridView, ByVal strValue As String, ByVal strSecond As String)
+        Dim intRow As Integer = objGrid.Rows.Add()
+        objGrid.Rows(intRow).Cells(0).Value = strValue
+        objGrid.Rows(intRow).Cells(1).Value = strSecond
+        objGrid.Rows(intRow).Cells(2).Value = "Remove"
+        objGrid.Rows(intRow).Cells(2).Style.ForeColor = Color.Blue
+        objGrid.Rows(intRow).Cells(2).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
+    End Sub
 
 End Class
 End Namespace

@@ -351,14 +351,7 @@ ErrHand:
                         ' The grid may only be changed on the thread that created it. When this is
                         ' called from another thread, the row is added through Invoke and RowIndex
                         ' is set inside the lambda.
-                        lstListView.Invoke(New MethodInvoker(Sub()
-                                                                 RowIndex = Grid.Rows.Add()
-                                                                 Grid.Rows(RowIndex).Cells(0).Value = ObjectName
-                                                                 Grid.Rows(RowIndex).Cells(1).Value = TrusteeName
-                                                                 Grid.Rows(RowIndex).Cells(2).Value = "Remove"
-                                                                 Grid.Rows(RowIndex).Cells(2).Style.ForeColor = Color.Blue
-                                                                 Grid.Rows(RowIndex).Cells(2).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
-                                                             End Sub))
+                        lstListView.Invoke(New Action(Of DataGridView, String, String)(AddressOf AddRemovableRow), Grid, ObjectName, TrusteeName)
                     Else
                         RowIndex = lstListView.Rows.Add()
                         lstListView.Rows(RowIndex).Cells(0).Value = strPathName
@@ -387,14 +380,7 @@ ErrHand:
                         If lstListView.InvokeRequired Then
                             Grid = lstListView
                             ObjectName = strPathName
-                            lstListView.Invoke(New MethodInvoker(Sub()
-                                                                     RowIndex = Grid.Rows.Add()
-                                                                     Grid.Rows(RowIndex).Cells(0).Value = ObjectName
-                                                                     Grid.Rows(RowIndex).Cells(1).Value = TrusteeName
-                                                                     Grid.Rows(RowIndex).Cells(2).Value = "Remove"
-                                                                     Grid.Rows(RowIndex).Cells(2).Style.ForeColor = Color.Blue
-                                                                     Grid.Rows(RowIndex).Cells(2).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
-                                                                 End Sub))
+                            lstListView.Invoke(New Action(Of DataGridView, String, String)(AddressOf AddRemovableRow), Grid, ObjectName, TrusteeName)
                         Else
                             RowIndex = lstListView.Rows.Add()
                             lstListView.Rows(RowIndex).Cells(0).Value = strPathName
@@ -530,8 +516,8 @@ ErrHand:
             _searchInfo.EnumObjectType = SearchInfo.ObjectinheritanceTypeEnum.HostInputBased
         End If
 
-        frmEnterpriseWithShares.gobjReportInfo = _searchInfo
-        objResult = frmEnterpriseWithShares.ShowDialog
+        My.Forms.frmEnterpriseWithShares.gobjReportInfo = _searchInfo
+        objResult = My.Forms.frmEnterpriseWithShares.ShowDialog
 
         If objResult = Windows.Forms.DialogResult.Cancel Then
             My.Forms.frmEnterpriseWithShares = Nothing
@@ -547,7 +533,7 @@ ErrHand:
 
         ' IIf evaluates both arguments. The tree on the first tab is used when that tab is
         ' selected; otherwise the trustee tree is used.
-        Call CollectSelectedShares(IIf(frmEnterpriseWithShares.tbEnterprise_Trustee.SelectedIndex = 0, frmEnterpriseWithShares.tvwEnterprise, frmEnterpriseWithShares.tvwEnterprise_Trustee), False, blnAccessPath)
+        Call CollectSelectedShares(IIf(My.Forms.frmEnterpriseWithShares.tbEnterprise_Trustee.SelectedIndex = 0, My.Forms.frmEnterpriseWithShares.tvwEnterprise, My.Forms.frmEnterpriseWithShares.tvwEnterprise_Trustee), False, blnAccessPath)
         My.Forms.frmEnterpriseWithShares = Nothing
 
 
@@ -597,5 +583,15 @@ ErrHand:
 
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Sub
+    ''' <summary>Adds a row (value, second column, blue "Remove" link) to the grid; run through Invoke from other threads.</summary>
+    Private Sub AddRemovableRow(ByVal objGrid As DataGridView, ByVal strValue As String, ByVal strSecond As String)
+        Dim intRow As Integer = objGrid.Rows.Add()
+        objGrid.Rows(intRow).Cells(0).Value = strValue
+        objGrid.Rows(intRow).Cells(1).Value = strSecond
+        objGrid.Rows(intRow).Cells(2).Value = "Remove"
+        objGrid.Rows(intRow).Cells(2).Style.ForeColor = Color.Blue
+        objGrid.Rows(intRow).Cells(2).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
+    End Sub
+
 End Class
 End Namespace
