@@ -171,6 +171,15 @@ Partial Friend Class PowerExportForm
 
     ' Variable to store the search info details.
     Private _searchInfo As New SearchInfo
+    ''' <summary>The validation e-mail and the error, permission and account-category choices of the export.</summary>
+    Public Property ValidationMailSubject As String
+    Public Property ValidationFromAddress As String
+    Public Property ValidationToAddress As String
+    Public Property ValidationMailBody As String
+    Public Property ValidationMailServer As String
+    Public Property SelectedErrors As String
+    Public Property SelectedPermissions As String
+    Public Property SelectedAccountcategory As String
 
     Public Sub New()
         ' These are assigned before InitializeComponent because setting control properties there

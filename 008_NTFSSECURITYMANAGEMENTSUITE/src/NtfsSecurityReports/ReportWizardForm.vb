@@ -336,6 +336,21 @@ Namespace NtfsSecurityReports
         ''' disposing one does not touch the other.
         ''' </summary>
         Private AdditionalMailSettingsForm As NTFSSECURITYMANAGEMENTSUITE.frmAdditionalMailSettings
+        ''' <summary>The validation e-mail and the error, permission and account-category choices of the export.</summary>
+        Public Property ValidationMailSubject As String
+        Public Property ValidationFromAddress As String
+        Public Property ValidationToAddress As String
+        Public Property ValidationMailBody As String
+        Public Property ValidationMailServer As String
+        Public Property SelectedErrors As String
+        Public Property SelectedPermissions As String
+        Public Property SelectedAccountcategory As String
+        ''' <summary>The field list and filter of the report and the account kinds it includes.</summary>
+        Public Property CustomFields As String = String.Empty
+        Public Property FilterConditions As String = String.Empty
+        Public Property UnknownAccounts As Boolean
+        Public Property DisabledAccounts As Boolean
+        Public Property ExpiredAccounts As Boolean
         Private SecondaryMailSettingsForm As NTFSSECURITYMANAGEMENTSUITE.frmAdditionalMailSettings
         Private IsMailEnabled As Boolean
         ''' <summary>
@@ -361,14 +376,6 @@ Namespace NtfsSecurityReports
         Private IsProcessing As Boolean
         Private BuiltinReportSelection As NTFSSECURITYMANAGEMENTSUITE.BuiltinReportSelectionInfo
         Private CurrentSearchInfo As NTFSSecurityManagementSuiteCommon.SearchInfo
-        Private _ValidationMailSubject As String
-        Private _ValidationFromAddress As String
-        Private _ValidationToAddress As String
-        Private _ValidationMailBody As String
-        Private _ValidationMailServer As String
-        Private _SelectedErrors As String
-        Private _SelectedPermissions As String
-        Private _SelectedAccountcategory As String
         Private SelectedShareName As String
         ''' <summary>
         ''' The generic list and dictionary fields start as Nothing, so code that adds to them must
