@@ -73,16 +73,16 @@ Partial Friend Class ReportWizardForm
 
         ' The SQL export format is offered only when the backend is SQL Server.
         If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
-            Me.cboSupportedFormatsUserList.Items.Clear()
-            Me.cboSupportedFormatsUserList.Items.Add("HTML")
-            Me.cboSupportedFormatsUserList.Items.Add("CSV")
-            Me.cboSupportedFormatsUserList.Items.Add("XLSX")
-            Me.cboSupportedFormatsUserList.Items.Add("SQL")
+            Me.cbofileformat.Items.Clear()
+            Me.cbofileformat.Items.Add("HTML")
+            Me.cbofileformat.Items.Add("CSV")
+            Me.cbofileformat.Items.Add("XLSX")
+            Me.cbofileformat.Items.Add("SQL")
         Else
-            Me.cboSupportedFormatsUserList.Items.Clear()
-            Me.cboSupportedFormatsUserList.Items.Add("HTML")
-            Me.cboSupportedFormatsUserList.Items.Add("CSV")
-            Me.cboSupportedFormatsUserList.Items.Add("XLSX")
+            Me.cbofileformat.Items.Clear()
+            Me.cbofileformat.Items.Add("HTML")
+            Me.cbofileformat.Items.Add("CSV")
+            Me.cbofileformat.Items.Add("XLSX")
         End If
 
         EmailControls(chkSendMail.CheckState = CheckState.Checked)
@@ -314,7 +314,7 @@ Partial Friend Class ReportWizardForm
         IsPermissionsReport = False
         ' Index 0 is "HTML" in both format lists built above, so this works on either backend. It
         ' must be set before the step is advanced.
-        cboSupportedFormatsUserList.SelectedIndex = 0
+        cbofileformat.SelectedIndex = 0
         ' Advances the wizard into its first step, so every flag, list and setting above must
         ' already be in place.
         cmdNext_Click(cmdNext, New System.EventArgs())

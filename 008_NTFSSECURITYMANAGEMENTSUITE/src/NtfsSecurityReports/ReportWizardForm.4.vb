@@ -61,21 +61,21 @@ Partial Friend Class ReportWizardForm
             Label281.Visible = False
         End If
         If Me.ReportCategoryName = "Report211" Or Me.ReportCategoryName = "Report212" Or Me.ReportCategoryName = "Report213" Or Me.ReportCategoryName = "Report214" Or Me.ReportCategoryName = "Report215" Then
-            Me.CmdFilter.Visible = True
+            Me.chkFilterUsers.Visible = True
             Me.txtFilterCondition.Visible = True
             Label291.Visible = True
             Me.lblHideIdenticalPerm.Visible = True
             Me.chkHideIdenticalPermissions.Visible = True
             Label281.Visible = False
         ElseIf Me.ReportCategoryName = "Report222" Or Me.ReportCategoryName = "Report223" Then
-            CmdFilter.Enabled = False
+            chkFilterUsers.Enabled = False
             txtFilterCondition.Enabled = False
             Label291.Visible = True
             Me.lblHideIdenticalPerm.Visible = True
             Me.chkHideIdenticalPermissions.Visible = True
             Label281.Visible = False
         Else
-            CmdFilter.Visible = False
+            chkFilterUsers.Visible = False
             txtFilterCondition.Visible = False
             Label281.Visible = False
         End If
@@ -104,7 +104,7 @@ Partial Friend Class ReportWizardForm
             Me.Frame4.Visible = True
         End If
         ' An unchecked filter discards the conditions, so none are stored.
-        If CmdFilter.Checked = False Then
+        If chkFilterUsers.Checked = False Then
             Me.FilterConditions = String.Empty
         Else
             txtFilterCondition.Enabled = True
@@ -386,7 +386,7 @@ Partial Friend Class ReportWizardForm
                     If chkIncludeErrors.Checked = False Then
                         Me.SelectedErrors = String.Empty
                     End If
-                    If Me.CmdFilter.Checked = False Then Me.FilterConditions = String.Empty
+                    If Me.chkFilterUsers.Checked = False Then Me.FilterConditions = String.Empty
                     ' Optional columns are appended in the order SID, membership columns, Member
                     ' of. Example: "[Name]" with SID and Member of checked becomes "[Name], [SID],
                     ' [Member of]". An empty CustomFields gives a string starting with ", ".
@@ -429,7 +429,7 @@ Partial Friend Class ReportWizardForm
                         Me.SelectedErrors = String.Empty
                     End If
 
-                    If Me.CmdFilter.Checked = False Then Me.FilterConditions = String.Empty
+                    If Me.chkFilterUsers.Checked = False Then Me.FilterConditions = String.Empty
                     If Me.chkIncludeSid.Checked Then
                         Me.CustomFields = CustomFields & ", "
                         Me.CustomFields = CustomFields & "[SID]"

@@ -8,7 +8,7 @@ Partial Class ReportWizardForm
 
     ''' <summary>
     ''' Walks every top-level node and recurses into each one, checked or not. blnCollect True adds
-    ''' checked shares to SelectedAccountsCollection, and blnIsCanelled False adds grid rows to lna.
+    ''' checked shares to SelectedAccountsCollection, and blnIsCanelled False adds grid rows to grdFolders.
     ''' The two flags work independently.
     ''' </summary>
     Public Sub CollectSelectedShares(ByRef trvShareFolder As TreeView, ByVal blnIsCanelled As Boolean, ByVal blnCollect As Boolean)
@@ -58,9 +58,9 @@ Partial Class ReportWizardForm
                                 If trnSharenode.Parent.Parent.Tag = "WKC" Or trnSharenode.Parent.Parent.Tag = "DC" Or trnSharenode.Parent.Parent.Tag = "SERVER" Then
                                     ' When the grandparent is a WKC, DC or SERVER node, the row's
                                     ' server text comes from one level higher.
-                                    AddCollectedSharedFolderToListView(Me.lna, trnSharenode.Text, trnSharenode.Parent.Parent.Parent.Text)
+                                    AddCollectedSharedFolderToListView(Me.grdFolders, trnSharenode.Text, trnSharenode.Parent.Parent.Parent.Text)
                                 Else
-                                    AddCollectedSharedFolderToListView(Me.lna, trnSharenode.Text, trnSharenode.Parent.Parent.Text)
+                                    AddCollectedSharedFolderToListView(Me.grdFolders, trnSharenode.Text, trnSharenode.Parent.Parent.Text)
                                 End If
                             End If
                         End If
@@ -115,16 +115,16 @@ Partial Class ReportWizardForm
                 If Not String.IsNullOrEmpty(strTempHeader) Then
                     If strTempHeader.StartsWith("*$^&@") Then
                         If PresentNode.Parent.Parent.Tag = "WKC" Or PresentNode.Parent.Parent.Tag = "DC" Or PresentNode.Parent.Parent.Tag = "SERVER" Then
-                            AddCollectedSharedFolderToListView(Me.lna, PresentNode.Text, PresentNode.Parent.Parent.Parent.Text)
+                            AddCollectedSharedFolderToListView(Me.grdFolders, PresentNode.Text, PresentNode.Parent.Parent.Parent.Text)
                         Else
-                            AddCollectedSharedFolderToListView(Me.lna, PresentNode.Text, PresentNode.Parent.Parent.Text)
+                            AddCollectedSharedFolderToListView(Me.grdFolders, PresentNode.Text, PresentNode.Parent.Parent.Text)
                         End If
                     ElseIf Not String.IsNullOrEmpty(strTempHeader) AndAlso PresentNode.Tag = "ShareList" Then
                         ReportHelpers.GetSavedShareFolders(PresentNode.Text, lstdomain)
                         ' lstdomain is new on each call, so the last ShareList node visited
                         ' decides ShareDomainWrappers.
                         ShareDomainWrappers = lstdomain
-                        AddSharesFromProfile(lna, lstdomain)
+                        AddSharesFromProfile(grdFolders, lstdomain)
                     End If
                 End If
             End If
@@ -164,9 +164,9 @@ Partial Class ReportWizardForm
                                 If Not String.IsNullOrEmpty(strTempHeader) Then
                                     If strTempHeader.StartsWith("*$^&@") Then
                                         If SubNode.Parent.Parent.Tag = "WKC" Or SubNode.Parent.Parent.Tag = "DC" Or SubNode.Parent.Parent.Tag = "SERVER" Then
-                                            AddCollectedSharedFolderToListView(Me.lna, SubNode.Text, SubNode.Parent.Parent.Parent.Text)
+                                            AddCollectedSharedFolderToListView(Me.grdFolders, SubNode.Text, SubNode.Parent.Parent.Parent.Text)
                                         Else
-                                            AddCollectedSharedFolderToListView(Me.lna, SubNode.Text, SubNode.Parent.Parent.Text)
+                                            AddCollectedSharedFolderToListView(Me.grdFolders, SubNode.Text, SubNode.Parent.Parent.Text)
                                         End If
                                     End If
                                 End If
@@ -175,7 +175,7 @@ Partial Class ReportWizardForm
                             strTempHeader = SubNode.Tag
                             If blnIsCancelled = False Then
                                 If Not String.IsNullOrEmpty(strTempHeader) Then
-                                    AddCollectedSharedFolderToListView(Me.lna, SubNode.Text, SubNode.Parent.Text)
+                                    AddCollectedSharedFolderToListView(Me.grdFolders, SubNode.Text, SubNode.Parent.Text)
                                 End If
                             End If
                         End If
@@ -225,9 +225,9 @@ Partial Class ReportWizardForm
                             If strTempHeader.StartsWith("*$^&@") Then
                                 strText = strTempHeader.Replace("*$^&@", "").Trim
                                 If trnSharenode.Parent.Parent.Tag = "WKC" Or trnSharenode.Parent.Parent.Tag = "DC" Then
-                                    AddCollectedSharedFolderToListView(Me.lna, trnSharenode.Text, trnSharenode.Parent.Parent.Parent.Text)
+                                    AddCollectedSharedFolderToListView(Me.grdFolders, trnSharenode.Text, trnSharenode.Parent.Parent.Parent.Text)
                                 Else
-                                    AddCollectedSharedFolderToListView(Me.lna, trnSharenode.Text, trnSharenode.Parent.Parent.Text)
+                                    AddCollectedSharedFolderToListView(Me.grdFolders, trnSharenode.Text, trnSharenode.Parent.Parent.Text)
                                 End If
                             End If
                         End If
@@ -274,9 +274,9 @@ Partial Class ReportWizardForm
                 If Not String.IsNullOrEmpty(strTempHeader) Then
                     If strTempHeader.StartsWith("*$^&@") Then
                         If PresentNode.Parent.Parent.Tag = "WKC" Or PresentNode.Parent.Parent.Tag = "DC" Then
-                            AddCollectedSharedFolderToListView(Me.lna, PresentNode.Text, PresentNode.Parent.Parent.Parent.Text)
+                            AddCollectedSharedFolderToListView(Me.grdFolders, PresentNode.Text, PresentNode.Parent.Parent.Parent.Text)
                         Else
-                            AddCollectedSharedFolderToListView(Me.lna, PresentNode.Text, PresentNode.Parent.Parent.Text)
+                            AddCollectedSharedFolderToListView(Me.grdFolders, PresentNode.Text, PresentNode.Parent.Parent.Text)
 
                         End If
                     End If
@@ -309,9 +309,9 @@ Partial Class ReportWizardForm
                                 If Not String.IsNullOrEmpty(strTempHeader) Then
                                     If strTempHeader.StartsWith("*$^&@") Then
                                         If SubNode.Parent.Parent.Tag = "WKC" Or SubNode.Parent.Parent.Tag = "DC" Then
-                                            AddCollectedSharedFolderToListView(Me.lna, SubNode.Text, SubNode.Parent.Parent.Parent.Text)
+                                            AddCollectedSharedFolderToListView(Me.grdFolders, SubNode.Text, SubNode.Parent.Parent.Parent.Text)
                                         Else
-                                            AddCollectedSharedFolderToListView(Me.lna, SubNode.Text, SubNode.Parent.Parent.Text)
+                                            AddCollectedSharedFolderToListView(Me.grdFolders, SubNode.Text, SubNode.Parent.Parent.Text)
 
                                         End If
                                     End If
@@ -424,7 +424,7 @@ Partial Class ReportWizardForm
                         If Not String.IsNullOrEmpty(strNodeTag) Then
                             If strNodeTag.StartsWith("*$^&@") Then
                                 ' Needs a grandparent, otherwise the Catch ends the loop.
-                                AddCollectedSharedFolderToListView(Me.lna, trnSharenode.Text, trnSharenode.Parent.Parent.Text)
+                                AddCollectedSharedFolderToListView(Me.grdFolders, trnSharenode.Text, trnSharenode.Parent.Parent.Text)
                             End If
                         End If
                     End If
