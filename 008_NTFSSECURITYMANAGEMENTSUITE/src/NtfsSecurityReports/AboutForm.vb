@@ -25,6 +25,8 @@ Namespace NtfsSecurityReports
 		End Sub
 		
 		Private Sub cmdLicAgreement_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdLicAgreement.Click
+			Dim frmLicense As New ZalvaVikLib.LicenseAgreementDialog
+			frmLicense.LoadAgreement()
 			frmLicense.ShowDialog()
 		End Sub
 		
