@@ -74,8 +74,13 @@ ExitRoutine:
 ExitRoutine:
     End Sub
 
+    ''' <summary>The size the progress dialog opens with; 0 keeps the designer's size.</summary>
+    Public Property DialogWidth As Integer
+    Public Property DialogHeight As Integer
+
     Public Sub ShowDialog()
         If Not objProgressDlg Is Nothing Then
+            If DialogWidth > 0 AndAlso DialogHeight > 0 Then objProgressDlg.Size = New System.Drawing.Size(DialogWidth, DialogHeight)
             mRunning = True
             objProgressDlg.gProcessingInfo = Me
             objProgressDlg.ShowDialog()
