@@ -17,7 +17,7 @@ Public Class FindData
     Private msFindWhat As String
     Private msOrgFindWhat As String
     Private mbStillSearching As Boolean
-    Private WithEvents objProgressDlg As FindProcessingDialog
+    Private WithEvents objProgressDlg As NTFSManagerDataCom.StatusDialogManager
 
     'User wants to cancel search.
     Private Sub objProgressDlg_onReportCollectionCanceled() Handles objProgressDlg.onReportCollectionCanceled
@@ -40,7 +40,7 @@ Public Class FindData
         msOrgFindWhat = strFindWhat
 
         Dim strTempFindWhat As String
-        Dim objProcessingDialog As frmFindProgressDialog
+        Dim objProcessingDialog As NTFSManagerDataCom.frmStatusDialogManager
 
         strTempFindWhat = strFindWhat
 
@@ -57,8 +57,8 @@ Public Class FindData
         mobjGrid = objDataGrid
 
         'Set up the progress bar
-        objProgressDlg = New FindProcessingDialog
-        objProcessingDialog = New frmFindProgressDialog
+        objProgressDlg = New NTFSManagerDataCom.StatusDialogManager
+        objProcessingDialog = New NTFSManagerDataCom.frmStatusDialogManager
         objProgressDlg.ProgressDialog = objProcessingDialog
 
         'Specify the function that will be called for the actual processing.
