@@ -80,7 +80,7 @@ Partial Module ReportHelpers
     ''' </summary>
     Public Sub LoadAppliedGrantpermissionsDetail(ByVal Managertask As String, ByVal pathlst As List(Of String), ByVal selectedAccountlist As List(Of String), ByVal permissions As List(Of String), ByVal ACEtype As String, Applyontotype As String, Reportname As String)
         Try
-            Dim objDetails As New AppliedPermissionsDialog
+            Dim objDetails As New NTFSSECURITYMANAGEMENTSUITE.SearchSummaryForm
             objDetails.LoadAppliedpermissionDetailsforGrant(Managertask, pathlst, selectedAccountlist, permissions, ACEtype, Applyontotype, Reportname)
             ' Set before ShowDialog so it is already visible when the modal dialog opens.
             objDetails.lus.Visible = True
@@ -93,7 +93,7 @@ Partial Module ReportHelpers
 
     Public Sub LoadAppliedManageSharepermissionsDetail(ByVal Managertask As String, ByVal pathlst As List(Of String), ByVal selectedAccountlist As List(Of String), ByVal permissions As List(Of String), ByVal ACEtype As String, Applyontotype As String, Reportname As String)
         Try
-            Dim objDetails As New AppliedPermissionsDialog
+            Dim objDetails As New NTFSSECURITYMANAGEMENTSUITE.SearchSummaryForm
             objDetails.LoadAppliedpermissionDetailsforManageShare(Managertask, pathlst, selectedAccountlist, permissions, ACEtype, Applyontotype, Reportname)
             objDetails.lus.Visible = True
             objDetails.ShowDialog()
@@ -105,7 +105,7 @@ Partial Module ReportHelpers
 
     Public Sub LoadAppliedCopypermissionsDetail(ByVal Managertask As String, ByVal sourcepathlst As List(Of String), ByVal targetpathlst As List(Of String), ByVal selectedAccountlist As ListView, Reportname As String)
         Try
-            Dim objDetails As New AppliedPermissionsDialog
+            Dim objDetails As New NTFSSECURITYMANAGEMENTSUITE.SearchSummaryForm
             objDetails.LoadAppliedpermissionDetailsforCopy(Managertask, sourcepathlst, targetpathlst, selectedAccountlist, Reportname)
             objDetails.lus.Visible = True
             objDetails.ShowDialog()
@@ -116,7 +116,7 @@ Partial Module ReportHelpers
     End Sub
     Public Sub LoadAppliedApplyCAPDetail(ByVal Managertask As String, ByVal pathlst As List(Of String), ByVal policyname As String, ByVal SelectedOptions As List(Of String), Reportname As String)
         Try
-            Dim objDetails As New AppliedPermissionsDialog
+            Dim objDetails As New NTFSSECURITYMANAGEMENTSUITE.SearchSummaryForm
             objDetails.LoadAppliedpermissionDetailsforApplyCAP(Managertask, pathlst, policyname, SelectedOptions, Reportname)
             objDetails.lus.Visible = True
             objDetails.ShowDialog()
@@ -128,7 +128,7 @@ Partial Module ReportHelpers
 
     Public Sub LoadAppliedRevokeCAPDetail(ByVal Managertask As String, ByVal pathlst As List(Of String), ByVal policyname As String, ByVal RevokeCAP As Boolean, ByVal RevokeSpecifiedCAP As Boolean, ByVal Applymode As Boolean, ByVal IncludeFiles As Boolean, ByVal Reportname As String)
         Try
-            Dim objDetails As New AppliedPermissionsDialog
+            Dim objDetails As New NTFSSECURITYMANAGEMENTSUITE.SearchSummaryForm
             objDetails.LoadAppliedpermissionDetailsforRevokeCAP(Managertask, pathlst, policyname, RevokeCAP, RevokeSpecifiedCAP, Applymode, IncludeFiles, Reportname)
             objDetails.lus.Visible = True
             objDetails.ShowDialog()
@@ -141,7 +141,7 @@ Partial Module ReportHelpers
     Public Sub LoadAppliedRevokePermissionDetail(ByVal Managertask As String, ByVal pathlst As List(Of String), ByVal selectedAccountlist As List(Of String), ByVal permissions As List(Of String), ByVal ACEtype As List(Of String), Applyontotype As String, Reportname As String, ByVal OrphanedSIDs As List(Of String), ByVal strAceOption As String, ByVal lstOfAccounts As Dictionary(Of List(Of String), List(Of String)))
         ' The dialog is created outside the Try, so an exception from its constructor reaches the
         ' caller instead of the log.
-        Dim objDetails As New AppliedPermissionsDialog
+        Dim objDetails As New NTFSSECURITYMANAGEMENTSUITE.SearchSummaryForm
         Try
             objDetails.loadAppliedpermissionDetailforRevoke(Managertask, pathlst, selectedAccountlist, permissions, ACEtype, Applyontotype, Reportname, OrphanedSIDs, strAceOption, lstOfAccounts)
             objDetails.lus.Visible = True
@@ -154,7 +154,7 @@ Partial Module ReportHelpers
 
     Public Sub LoadAppliedCopyAccountpermissionsDetail(ByVal Managertask As String, ByVal pathlst As List(Of String), ByVal selectedReplacelist As List(Of String), ByVal selectedAccountlist As List(Of String), ByVal permissions As List(Of String), ByVal ACEtype As String, Applyontotype As String, Reportname As String, ByVal Selectedoptions As List(Of String), ByVal IsErrorFreeStatus As Boolean, ByVal ErrorDescription As List(Of String))
         Try
-            Dim objDetails As New AppliedPermissionsDialog
+            Dim objDetails As New NTFSSECURITYMANAGEMENTSUITE.SearchSummaryForm
             objDetails.LoadAppliedpermissionDetailforCopyAccount(Managertask, pathlst, selectedReplacelist, selectedAccountlist, permissions, ACEtype, Applyontotype, Reportname, Selectedoptions, IsErrorFreeStatus, ErrorDescription)
             objDetails.lus.Visible = True
             objDetails.ShowDialog()
