@@ -254,6 +254,7 @@ Namespace NtfsSecurityReports
         Public Property IsSearchLoaded As Boolean
         Public Property SearchReportName As String = String.Empty
         Public Property TempReportName As String = String.Empty
+        Public Property IsInputFromProgram As Boolean
         Private _searchInfo As NTFSSecurityManagementSuiteCommon.SearchInfo
         Private _isDirty As Boolean
         Private _statusText As String
