@@ -87,7 +87,7 @@ Namespace NtfsSecurityReports
                         InsertToListSettingsOptionsTable(cboReports, False, "", gTaskSettings.HasCustomData)
                     End If
 
-                    InsertSecurityVulnerabilitiesOptions(Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, False, False, tvwReports.SelectedNode.Text, tvwReports.SelectedNode.Text)
+                    ReportHelpers.SaveTaskReport(Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, tvwReports.SelectedNode.Text, _exportState)
 
                     If tvwReports.SelectedNode IsNot Nothing Then
 
@@ -174,7 +174,7 @@ Namespace NtfsSecurityReports
                                 ' IIf evaluates both branches, so DbName and SingleSQLDbName are
                                 ' both called whichever back end is active. Only the chosen result
                                 ' is used.
-                                If gTaskSettings.Mode = "Edit" Then LoadAccountsListForScanProfilePowerExport(lstLoadSelectedAccountList, Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), GObj_DataHandler.GetTableResName("TempScheduleInfo"))
+                                If gTaskSettings.Mode = "Edit" Then LoadAccountsListForScanProfilePowerExport(grdSelectedAccounts, Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), GObj_DataHandler.GetTableResName("TempScheduleInfo"))
 
                                 fraUserListSelection.Visible = True
                                 fraUserListSelection.BringToFront()
@@ -185,7 +185,7 @@ Namespace NtfsSecurityReports
                                 _isRefreshing = True
 
                                 If gTaskSettings.Mode <> "Create" Then
-                                    LoadAccountsListtoGrid(lstSelectedForScanProfile, tvwReports.SelectedNode.Name, _selectedAccounts)
+                                    LoadAccountsListtoGrid(grdFolders, tvwReports.SelectedNode.Name, _selectedAccounts)
                                 End If
 
                                 fraServerSelForShareList.Visible = True
@@ -201,7 +201,7 @@ Namespace NtfsSecurityReports
 
                                 fraReports.Visible = False
 
-                                If gTaskSettings.Mode = "Edit" Then LoadAccountsListtoGrid(lstSelectedForScanProfile, tvwReports.SelectedNode.Name, _selectedAccounts)
+                                If gTaskSettings.Mode = "Edit" Then LoadAccountsListtoGrid(grdFolders, tvwReports.SelectedNode.Name, _selectedAccounts)
                                 fraServerSelForShareList.Visible = True
                                 fraServerSelForShareList.BringToFront()
                                 _isTreeLoading = False
@@ -216,7 +216,7 @@ Namespace NtfsSecurityReports
 
                                 fraReports.Visible = False
                                 fraServerSelForShareList.Visible = False
-                                If gTaskSettings.Mode = "Edit" Then LoadAccountsListForScanProfilePowerExport(lstLoadSelectedAccountList, Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), GObj_DataHandler.GetTableResName("TempScheduleInfo"))
+                                If gTaskSettings.Mode = "Edit" Then LoadAccountsListForScanProfilePowerExport(grdSelectedAccounts, Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), GObj_DataHandler.GetTableResName("TempScheduleInfo"))
 
 
                                 fraUserListSelection.Visible = True
@@ -291,7 +291,7 @@ Namespace NtfsSecurityReports
                             Else
                                 ' Writes the selected accounts and the report options to the
                                 ' temporary schedule tables before the summary is built from them.
-                                LoadSelectedAccountsForTask(lstSelectedForScanProfile, tvwReports.SelectedNode.Name, Trim(TxtTaskName.Text), _selectedAccounts _
+                                LoadSelectedAccountsForTask(grdFolders, tvwReports.SelectedNode.Name, Trim(TxtTaskName.Text), _selectedAccounts _
                                                 , IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), GObj_DataHandler.GetTableResName("TempScheduleInfo"))
 
                                 SaveFolderLevelOptionsForSecurityVulnerabilities(IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, _
@@ -301,7 +301,7 @@ Namespace NtfsSecurityReports
                                                                        GObj_DataHandler.GetTableResName("TempScheduleInfo"), False, False, "N", "N", ValidationMailServer _
                                                                          , ValidationMailSubject, ValidationMailBody, ValidationFromAddress, ValidationToAddress, False, SelectedErrors, SelectedPermissions, SelectedAccountcategory _
                                                                          , False, ShareCheckBox.Checked, "", "", chkIncludeMember.CheckState = System.Windows.Forms.CheckState.Checked, False, False, _
-                                                                    False, chkIncludeSubfolder.CheckState = System.Windows.Forms.CheckState.Checked)
+                                                                    False, chkFiles.CheckState = System.Windows.Forms.CheckState.Checked)
                                 ConstructExportMessage()
 
                                 fraSummary.Visible = True
@@ -311,10 +311,10 @@ Namespace NtfsSecurityReports
                         Case 6
                             ' Same saves as step 5 of the other reports, plus the NTFS permission
                             ' options, for the reports with the extra selection panel.
-                            LoadSelectedAccountsForTask(lstSelectedForScanProfile, tvwReports.SelectedNode.Name, Trim(TxtTaskName.Text), _selectedAccounts _
+                            LoadSelectedAccountsForTask(grdFolders, tvwReports.SelectedNode.Name, Trim(TxtTaskName.Text), _selectedAccounts _
                            , IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), GObj_DataHandler.GetTableResName("TempScheduleInfo"))
 
-                            SaveNTFSPermConfigOptions(Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, _
+                            ReportHelpers.SaveReportDisplayOptions(Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, _
                                                        IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), GObj_DataHandler.GetTableResName("TempScheduleInfo"), IIf(chkHideIdenticalPermissions.Checked = True, True, False))
 
                             SaveFolderLevelOptionsForSecurityVulnerabilities(IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, _
@@ -325,7 +325,7 @@ Namespace NtfsSecurityReports
                                                                                 GObj_DataHandler.GetTableResName("TempScheduleInfo"), False, False, "N", "N", ValidationMailServer _
                                                                          , ValidationMailSubject, ValidationMailBody, ValidationFromAddress, ValidationToAddress, False, SelectedErrors, SelectedPermissions, SelectedAccountcategory _
                                                                          , False, ShareCheckBox.Checked, "", "", chkIncludeMember.CheckState = System.Windows.Forms.CheckState.Checked, False, False, _
-                                                                    False, chkIncludeSubfolder.CheckState = System.Windows.Forms.CheckState.Checked)
+                                                                    False, chkFiles.CheckState = System.Windows.Forms.CheckState.Checked)
                             ConstructExportMessage()
 
                             fraSummary.Visible = True

@@ -66,21 +66,21 @@ Partial Friend Class PowerExportForm
 
                 If (rsOpened) Then
 
-                    For rowIndex = 0 To lnv.Rows.Count - 1
+                    For rowIndex = 0 To grdFolders.Rows.Count - 1
                         Err.Clear()
                         ' The placeholder row is skipped.
-                        If (lnv.Rows(rowIndex).Cells(0).Value = "Click here to add server or shared folder") Then Continue For
+                        If (grdFolders.Rows(rowIndex).Cells(0).Value = "Click here to add server or shared folder") Then Continue For
                         ' A trailing " (All Shares)" is cut at the first "(" and the grid cell is
                         ' overwritten with the result. For example, "SRV1 (All Shares)" becomes
                         ' "SRV1". That trimmed text is the key used in sharedFolders.
-                        If (lnv.Rows(rowIndex).Cells(0).Value.Contains(" (All Shares)")) Then
-                            nameParts = lnv.Rows(rowIndex).Cells(0).Value.Split("(")
-                            lnv.Rows(rowIndex).Cells(0).Value = nameParts(0).Trim
+                        If (grdFolders.Rows(rowIndex).Cells(0).Value.Contains(" (All Shares)")) Then
+                            nameParts = grdFolders.Rows(rowIndex).Cells(0).Value.Split("(")
+                            grdFolders.Rows(rowIndex).Cells(0).Value = nameParts(0).Trim
                         End If
 
                         ' If the name is not a key in sharedFolders, an error is raised. It jumps
                         ' to ThisError and ends the save, and rows already added stay written.
-                        folderInfo = sharedFolders(lnv.Rows(rowIndex).Cells(0).Value)
+                        folderInfo = sharedFolders(grdFolders.Rows(rowIndex).Cells(0).Value)
 
                         ' The flags are stored as the text "True" or "False", not as booleans.
                         upToText = IIf(folderInfo.SubFolderLevelUpto, "True", "False")
@@ -95,7 +95,7 @@ Partial Friend Class PowerExportForm
 
                             rs.AddNew()
 
-                            rs("Folder Path") = lnv.Rows(rowIndex).Cells(0).Value
+                            rs("Folder Path") = grdFolders.Rows(rowIndex).Cells(0).Value
                             rs("ReportID").Value = reportId
 
                             rs("Include Upto") = upToText

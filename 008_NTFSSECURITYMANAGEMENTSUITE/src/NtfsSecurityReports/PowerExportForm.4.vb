@@ -274,33 +274,33 @@ Partial Friend Class PowerExportForm
     ''' delivery.
     ''' </summary>
     Private Sub OnExportFormatChanged(ByVal sender As Object, _
-                       ByVal e As System.EventArgs)
+                       ByVal e As System.EventArgs) Handles cbofileformat.SelectedIndexChanged, chkemail.CheckedChanged
         Dim optionsEnabled As Boolean = False
         ' The XLS match is case-sensitive, unlike the SQL match below. Showing the version list
         ' resets it to its first entry.
-        If cboSelFormat.Text = "XLS" Then
-            cboExcelVersion.Visible = True
+        If cbofileformat.Text = "XLS" Then
+            cmbExcelVersion.Visible = True
             lblExcelVersion.Visible = True
-            If cboExcelVersion.Items.Count > 0 Then
-                cboExcelVersion.SelectedIndex = 0
+            If cmbExcelVersion.Items.Count > 0 Then
+                cmbExcelVersion.SelectedIndex = 0
             End If
         Else
-            cboExcelVersion.Visible = False
+            cmbExcelVersion.Visible = False
             lblExcelVersion.Visible = False
         End If
-        If String.Equals(cboSelFormat.Text, "SQL", System.StringComparison.InvariantCultureIgnoreCase) Then
+        If String.Equals(cbofileformat.Text, "SQL", System.StringComparison.InvariantCultureIgnoreCase) Then
             lblExportPath.Enabled = False
             txtExportPath.Enabled = False
             CmdBrowse.Enabled = False
             ' Mail is unchecked before being disabled, so the final block below also disables the
             ' mail detail controls.
-            chkSendMail.Checked = False
-            chkSendMail.Enabled = False
-            lblMailTo.Enabled = False
-            txtMailTo.Enabled = False
-            lblMailSubject.Enabled = False
-            txtMailSubject.Enabled = False
-            cmdMailSettings.Enabled = False
+            chkemail.Checked = False
+            chkemail.Enabled = False
+            lbltoaddress.Enabled = False
+            txttoaddress.Enabled = False
+            _additionalMailSettings.lblMailSubject.Enabled = False
+            _additionalMailSettings.txtMailSubject.Enabled = False
+            cmdAdditionalSettings.Enabled = False
         Else
             ' The path controls are only enabled here, never disabled. An unchecked export box
             ' keeps their current state.
@@ -309,25 +309,25 @@ Partial Friend Class PowerExportForm
                 txtExportPath.Enabled = True
                 CmdBrowse.Enabled = True
             End If
-            chkSendMail.Enabled = True
-            lblMailTo.Enabled = True
-            txtMailTo.Enabled = True
-            lblMailSubject.Enabled = True
-            txtMailSubject.Enabled = True
-            cmdMailSettings.Enabled = True
+            chkemail.Enabled = True
+            lbltoaddress.Enabled = True
+            txttoaddress.Enabled = True
+            _additionalMailSettings.lblMailSubject.Enabled = True
+            _additionalMailSettings.txtMailSubject.Enabled = True
+            cmdAdditionalSettings.Enabled = True
         End If
-        ' This runs last, so the mail detail controls always end up following chkSendMail. That
-        ' overrides the enabling just above, while chkSendMail itself stays as set.
-        If chkSendMail.Checked Then
+        ' This runs last, so the mail detail controls always end up following chkemail. That
+        ' overrides the enabling just above, while chkemail itself stays as set.
+        If chkemail.Checked Then
             optionsEnabled = True
         Else
             optionsEnabled = False
         End If
-        lblMailTo.Enabled = optionsEnabled
-        txtMailTo.Enabled = optionsEnabled
-        txtMailSubject.Enabled = optionsEnabled
-        lblMailSubject.Enabled = optionsEnabled
-        cmdMailSettings.Enabled = optionsEnabled
+        lbltoaddress.Enabled = optionsEnabled
+        txttoaddress.Enabled = optionsEnabled
+        _additionalMailSettings.txtMailSubject.Enabled = optionsEnabled
+        _additionalMailSettings.lblMailSubject.Enabled = optionsEnabled
+        cmdAdditionalSettings.Enabled = optionsEnabled
     End Sub
 
 #Region "******** Export Tab Events ********"
@@ -336,12 +336,12 @@ Partial Friend Class PowerExportForm
     ''' The path controls are enabled only when export is checked and the format is not SQL,
     ''' compared ignoring case.
     ''' </summary>
-    Private Sub UpdateExportControls(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub UpdateExportControls(ByVal sender As Object, ByVal e As System.EventArgs) Handles ChkExport.CheckedChanged, cbofileformat.SelectedIndexChanged
         If ToolTip1.Active = True Then
-            ToolTip1.Hide(txtMailTo)
+            ToolTip1.Hide(txttoaddress)
         End If
         Dim Flag As Boolean
-        Flag = (ChkExport.CheckState = CheckState.Checked And Not String.Equals(cboSelFormat.Text, "SQL", System.StringComparison.InvariantCultureIgnoreCase))
+        Flag = (ChkExport.CheckState = CheckState.Checked And Not String.Equals(cbofileformat.Text, "SQL", System.StringComparison.InvariantCultureIgnoreCase))
         lblExportPath.Enabled = Flag
         CmdBrowse.Enabled = Flag
         txtExportPath.Enabled = Flag
