@@ -40,7 +40,7 @@ Partial Friend Class ReportWizardForm
         SelectedReportsCollection = New Collection()
 
         cmdAddFolder.Enabled = False
-        chkErrCount.Visible = False
+        CheckBox4.Visible = False
 
         'Check DB Tables
         If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
@@ -69,7 +69,7 @@ Partial Friend Class ReportWizardForm
         IsScheduleValid = False
 
         SelectedReportName = ""
-        _Command4_3.Enabled = False
+        cmdRemove.Enabled = False
 
         ' The SQL export format is offered only when the backend is SQL Server.
         If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
@@ -85,13 +85,13 @@ Partial Friend Class ReportWizardForm
             Me.cbofileformat.Items.Add("XLSX")
         End If
 
-        EmailControls(chkSendMail.CheckState = CheckState.Checked)
+        EmailControls(chkemail.CheckState = CheckState.Checked)
         SetInitialEmailSettings()
 
-        LoadSavedProfiles(Me.cboProfiles)
-        LoadSavedAccountProfiles(Me.cboProfilesAccount)
-        LoadSavedAccountProfiles(Me.cboProfilesAccount2)
-        LoadSavedShareProfiles(Me.cboProfilesShare)
+        LoadSavedProfiles(Me.cboSavedProfiles)
+        LoadSavedAccountProfiles(Me.cboSavedAccProfile)
+        LoadSavedAccountProfiles(Me.cboSavedUserProfiiles)
+        LoadSavedShareProfiles(Me.cboSavedShareProfiles)
 
         ' The wizard starts before its first step, and the final cmdNext_Click moves it forward
         ' from here.
@@ -106,18 +106,18 @@ Partial Friend Class ReportWizardForm
         If NTFSSecurityManagementSuiteCommon.mGlob.gstrAuditorLicenseType = "NFR License" Or NTFSSecurityManagementSuiteCommon.mGlob.gstrAuditorLicenseType = "Consulting License" Then
             If Not String.Equals(strTotalUnits, "Unlimited", StringComparison.InvariantCultureIgnoreCase) Then
                 strSummaryMessage = "Note: This " & mGlob.gstrAuditorLicenseType & "  exports / e-mails only the first " & strTotalUnits & " records."
-                Me.lblNote.Visible = True
-                Me.lblNote.Text = strSummaryMessage
+                Me.lblEvalInfo.Visible = True
+                Me.lblEvalInfo.Text = strSummaryMessage
             Else
-                Me.lblNote.Visible = False
+                Me.lblEvalInfo.Visible = False
             End If
         Else
             If mGlob.GB_FullVersion = False Then
                 strSummaryMessage = "Note: This evaluation version exports / e-mails only the first " & mVariables.gstrAuditorModuleTotalUnits & " records."
-                Me.lblNote.Visible = True
-                Me.lblNote.Text = strSummaryMessage
+                Me.lblEvalInfo.Visible = True
+                Me.lblEvalInfo.Text = strSummaryMessage
             Else
-                Me.lblNote.Visible = False
+                Me.lblEvalInfo.Visible = False
             End If
         End If
 
@@ -199,14 +199,14 @@ Partial Friend Class ReportWizardForm
 
                     '//Filter and Custom Fields
                     If Not String.IsNullOrWhiteSpace(FilterConditions) Then
-                        Me.chkFilterExpression.Checked = True
-                        Me.cmdFilterExp.Enabled = True
+                        Me.chkFilterUsers.Checked = True
+                        Me.btnFilter.Enabled = True
                     Else
-                        Me.chkFilterExpression.Checked = False
-                        Me.cmdFilterExp.Enabled = False
+                        Me.chkFilterUsers.Checked = False
+                        Me.btnFilter.Enabled = False
                     End If
 
-                    Me.chkUnknownAccount.CheckState = IIf(BlnChkUnknown, CheckState.Checked, CheckState.Unchecked)
+                    Me.chkExcludeInheritedPermissions.CheckState = IIf(BlnChkUnknown, CheckState.Checked, CheckState.Unchecked)
                     Me.chkHideIdenticalPermissions.CheckState = IIf(blnHideIdenticalPermissions, CheckState.Checked, CheckState.Unchecked)
                     Me.chkIncludeMembership.CheckState = IIf(blnIncludeMembership, CheckState.Checked, CheckState.Unchecked)
                     Me.chkIncludeMember.CheckState = IIf(blnIncludeMember, CheckState.Checked, CheckState.Unchecked)
@@ -214,7 +214,7 @@ Partial Friend Class ReportWizardForm
 
                     chkValidateError.Checked = False
                     Me.chkValidateError.CheckState = IIf(strValidateError = "Y", CheckState.Checked, CheckState.Unchecked)
-                    Me.chkErrCount.CheckState = IIf(blnSelectFirstItem, CheckState.Checked, CheckState.Unchecked)
+                    Me.CheckBox4.CheckState = IIf(blnSelectFirstItem, CheckState.Checked, CheckState.Unchecked)
                     '//Error Options
                     If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         blnHiligt = IIf(strChkErrors = "Y", CheckState.Checked, CheckState.Unchecked)
@@ -245,14 +245,14 @@ Partial Friend Class ReportWizardForm
                     ' Only "Y" selects the except option. Any other value, including an empty one,
                     ' falls back to e-mail.
                     If strNoExportErrors = "Y" Then
-                        optEmail.Checked = False
-                        optExcept.Checked = True
+                        optCollectData.Checked = False
+                        optSkipDataCollection.Checked = True
                     Else
-                        optEmail.Checked = True
-                        optExcept.Checked = False
+                        optCollectData.Checked = True
+                        optSkipDataCollection.Checked = False
                     End If
 
-                    Me.txtServerName3.Enabled = optExcept.Checked
+                    Me.ValidationEmailDetails.Enabled = optSkipDataCollection.Checked
                     ValidationMailServer = strSMTPServer
                     ValidationMailBody = strEmailBody
                     ValidationMailSubject = strEmailSubject
@@ -261,22 +261,22 @@ Partial Friend Class ReportWizardForm
 
                     ' These options follow their parent checkboxes, and both branches apply the
                     ' same rule.
-                    Me.optEmail.Enabled = IIf(chkValidateError.Checked = True, True, False)
-                    Me.optExcept.Enabled = IIf(chkValidateError.Checked = True, True, False)
-                    Me.chkHiligtSel.Enabled = IIf(chkHighlightItems.Checked = True, True, False)
-                    Me.chkIncludeErrorsSel.Enabled = IIf(chkIncludeErrors.Checked = True, True, False)
+                    Me.optCollectData.Enabled = IIf(chkValidateError.Checked = True, True, False)
+                    Me.optSkipDataCollection.Enabled = IIf(chkValidateError.Checked = True, True, False)
+                    Me.tabHighlightItems.Enabled = IIf(chkHighlightItems.Checked = True, True, False)
+                    Me.cmdErrorDetails.Enabled = IIf(chkIncludeErrors.Checked = True, True, False)
 
                 End If
             Else
-                Me.optEmail.Enabled = IIf(chkValidateError.Checked = True, True, False)
-                Me.optExcept.Enabled = IIf(chkValidateError.Checked = True, True, False)
-                Me.chkHiligtSel.Enabled = IIf(chkHighlightItems.Checked = True, True, False)
-                Me.chkIncludeErrorsSel.Enabled = IIf(chkIncludeErrors.Checked = True, True, False)
+                Me.optCollectData.Enabled = IIf(chkValidateError.Checked = True, True, False)
+                Me.optSkipDataCollection.Enabled = IIf(chkValidateError.Checked = True, True, False)
+                Me.tabHighlightItems.Enabled = IIf(chkHighlightItems.Checked = True, True, False)
+                Me.cmdErrorDetails.Enabled = IIf(chkIncludeErrors.Checked = True, True, False)
             End If
 
             ' The server field follows whether the except option is enabled, which means whether
             ' error validation is checked.
-            Me.txtServerName3.Enabled = optExcept.Enabled
+            Me.ValidationEmailDetails.Enabled = optSkipDataCollection.Enabled
 
             IsShareReport = False
             IsServerReport = False
@@ -287,11 +287,11 @@ Partial Friend Class ReportWizardForm
             chkUser.CheckState = CheckState.Checked
 
             ' The reuse choice comes from the user's saved settings, not from the task.
-            chkReuseAccount.Checked = My.Settings.ReuseEnumeration
+            chkUsethisEnum.Checked = My.Settings.ReuseEnumeration
             Call FilterExpFields()
-            Call SetViewType(lvwAccounts, False)
+            Call SetViewType(lvwAccountsList, False)
 
-            Call FillTreeWithDomains(TvwAD, False, False, "computers", False)
+            Call FillTreeWithDomains(tvwUserListServers, False, False, "computers", False)
         Else
             ' Standard tasks get the same tree layout, but none of the built-in option setup.
             Me.tvwReports.HideSelection = True

@@ -89,18 +89,18 @@ Partial Friend Class ReportWizardForm
 
             ' TaskError is the inverse of the save result. The confirmation message is shown only
             ' when the save succeeded.
-            bFlg = Finish_Click(gTaskSettings.Mode)
+            bFlg = SaveTask(gTaskSettings.Mode)
             gTaskSettings.TaskError = Not bFlg
             If gTaskSettings.Mode = "Create" Then
                 ' The name is validated only for new tasks.
-                Validate_Click(Trim(TxtTaskName.Text), IsCancelled)
+                RegisterNewTask(Trim(TxtTaskName.Text), IsCancelled)
             End If
             'update the cboReports list.
             If gTaskSettings.Mode <> "Create" Then
                 ' In create mode, an empty name is passed instead of the task name.
-                LoadCriteriaComboWithTaskforSQL(cboReports, IsCancelled, Trim(TxtTaskName.Text), gTaskSettings.HasCustomData)
+                LoadTaskReports(cboReports, IsCancelled, Trim(TxtTaskName.Text), gTaskSettings.HasCustomData)
             Else
-                LoadCriteriaComboWithTaskforSQL(cboReports, IsCancelled, "", gTaskSettings.HasCustomData)
+                LoadTaskReports(cboReports, IsCancelled, "", gTaskSettings.HasCustomData)
             End If
             'if the task is modified then the value in the info store will get reflected.
             If IsSaving Then
@@ -123,8 +123,8 @@ Partial Friend Class ReportWizardForm
                     strDBConnString = "MDB"
                 ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                     strDBConnString = "SQL"
-                    ' This is True only for a SQL back end that uses Windows authentication.
-                    If ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.WindowsAuthentication Then
+                    ' This is True only for a SQL back end that keeps all data in a single database.
+                    If ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.SingleDB Then
                         IsSharepointDatabase = True
                     Else
                         IsSharepointDatabase = False
@@ -289,7 +289,7 @@ Partial Friend Class ReportWizardForm
                     tvwCriteriaSettings.Focus()
                 Else
                     If IsSaving Or IsBackNavigation Then
-                        LoadExportSettings(SecondaryStep)
+                        ShowExportSettings(SecondaryStep)
                         fraExportSettings.Visible = True
                         ' Set only when the export page is shown.
                         IsValidating = True
@@ -309,7 +309,7 @@ Partial Friend Class ReportWizardForm
 
             Case 5
                 If IsSaving And IsBackNavigation Then
-                    LoadExportSettings(SecondaryStep)
+                    ShowExportSettings(SecondaryStep)
                     fraExportSettings.Visible = True
                     IsValidating = True
                     ChkExport.Focus()
@@ -321,11 +321,11 @@ Partial Friend Class ReportWizardForm
                         If cboScheduleTask.SelectedIndex = -1 Then
                             _taskDetails = New ReportSettings
                             If gTaskSettings.Mode = "Create" Then
-                                InitializeADOTaskforSQLms(_taskDetails)
+                                LoadDefaultSchedule(_taskDetails)
                             Else
-                                FillADOTaskforSQLInfo1(Trim(TxtTaskName.Text), _taskDetails)
+                                LoadTaskSchedule(Trim(TxtTaskName.Text), _taskDetails)
                             End If
-                            TaskListViewUpdation()
+                            ShowScheduleSettings()
                         End If
                         fraScheduleSettings.Visible = True
                         IsInitializing = True
@@ -339,18 +339,18 @@ Partial Friend Class ReportWizardForm
                         _taskDetails = New ReportSettings
 
                         If gTaskSettings.Mode = "Create" Then
-                            InitializeADOTaskforSQLms(_taskDetails)
+                            LoadDefaultSchedule(_taskDetails)
                         Else
-                            FillADOTaskforSQLInfo1(Trim(TxtTaskName.Text), _taskDetails)
+                            LoadTaskSchedule(Trim(TxtTaskName.Text), _taskDetails)
                         End If
-                        TaskListViewUpdation()
+                        ShowScheduleSettings()
                     End If
                     fraScheduleSettings.Visible = True
                     IsInitializing = True
                     TxtTaskName.Focus()
                 Else
                     If IsSaving Or IsBackNavigation Then
-                        EmailListViewUpdation()
+                        ShowSummary()
                         fraSummary.Visible = True
                         txtSchedule.Focus()
                     Else
@@ -364,7 +364,7 @@ Partial Friend Class ReportWizardForm
                             Else
                                 If IsServerReport Then
 
-                                    EmailListViewUpdation()
+                                    ShowSummary()
                                     fraSummary.Visible = True
                                     txtSchedule.Focus()
                                 End If
@@ -376,7 +376,7 @@ Partial Friend Class ReportWizardForm
             Case 7
                 If IsSaving Or IsBackNavigation Then
 
-                    EmailListViewUpdation()
+                    ShowSummary()
                     fraSummary.Visible = True
                     txtSchedule.Focus()
                 Else
@@ -388,11 +388,11 @@ Partial Friend Class ReportWizardForm
                                 _taskDetails = New ReportSettings
 
                                 If gTaskSettings.Mode = "Create" Then
-                                    InitializeADOTaskforSQLms(_taskDetails)
+                                    LoadDefaultSchedule(_taskDetails)
                                 Else
-                                    FillADOTaskforSQLInfo1(Trim(TxtTaskName.Text), _taskDetails)
+                                    LoadTaskSchedule(Trim(TxtTaskName.Text), _taskDetails)
                                 End If
-                                TaskListViewUpdation()
+                                ShowScheduleSettings()
                             End If
                             fraScheduleSettings.Visible = True
                             IsInitializing = True
@@ -405,7 +405,7 @@ Partial Friend Class ReportWizardForm
             Case 8
                 If IsDomainReport Then
                     If IsShareReport Then
-                        EmailListViewUpdation()
+                        ShowSummary()
                         fraSummary.Visible = True
                         txtSchedule.Focus()
                     End If

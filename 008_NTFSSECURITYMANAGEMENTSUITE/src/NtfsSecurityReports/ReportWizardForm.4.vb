@@ -44,10 +44,10 @@ Partial Friend Class ReportWizardForm
             chkIncludeMembership.Visible = True
             chkIncludeSid.Visible = True
             Me.frmforhighlight.Visible = True
-            Label291.Visible = True
+            btnCustomize.Visible = True
             Me.lblHideIdenticalPerm.Visible = True
             Me.chkHideIdenticalPermissions.Visible = True
-            Label281.Visible = False
+            chkIncludefiles.Visible = False
         End If
         If Me.ReportCategoryName = "Report213" Or Me.ReportCategoryName = "Report210" Then
             chkIncludeMember.Visible = False
@@ -55,59 +55,59 @@ Partial Friend Class ReportWizardForm
         Else
             chkIncludeMember.Visible = True
             Me.frmforhighlight.Visible = True
-            Label291.Visible = True
+            btnCustomize.Visible = True
             Me.lblHideIdenticalPerm.Visible = True
             Me.chkHideIdenticalPermissions.Visible = True
-            Label281.Visible = False
+            chkIncludefiles.Visible = False
         End If
         If Me.ReportCategoryName = "Report211" Or Me.ReportCategoryName = "Report212" Or Me.ReportCategoryName = "Report213" Or Me.ReportCategoryName = "Report214" Or Me.ReportCategoryName = "Report215" Then
             Me.chkFilterUsers.Visible = True
-            Me.txtFilterCondition.Visible = True
-            Label291.Visible = True
+            Me.btnFilter.Visible = True
+            btnCustomize.Visible = True
             Me.lblHideIdenticalPerm.Visible = True
             Me.chkHideIdenticalPermissions.Visible = True
-            Label281.Visible = False
+            chkIncludefiles.Visible = False
         ElseIf Me.ReportCategoryName = "Report222" Or Me.ReportCategoryName = "Report223" Then
             chkFilterUsers.Enabled = False
-            txtFilterCondition.Enabled = False
-            Label291.Visible = True
+            btnFilter.Enabled = False
+            btnCustomize.Visible = True
             Me.lblHideIdenticalPerm.Visible = True
             Me.chkHideIdenticalPermissions.Visible = True
-            Label281.Visible = False
+            chkIncludefiles.Visible = False
         Else
             chkFilterUsers.Visible = False
-            txtFilterCondition.Visible = False
-            Label281.Visible = False
+            btnFilter.Visible = False
+            chkIncludefiles.Visible = False
         End If
         If Me.ReportCategoryName = "Report210" Then
             Me.lblHideIdenticalPerm.Visible = False
             Me.chkHideIdenticalPermissions.Visible = False
-            Label281.Visible = True
-            Me.Label281.Location = New Point(11, 262)
-            Label281.Enabled = False
-            Label291.Visible = False
-            Label311.Visible = False
+            chkIncludefiles.Visible = True
+            Me.chkIncludefiles.Location = New Point(11, 262)
+            chkIncludefiles.Enabled = False
+            btnCustomize.Visible = False
+            chkExcludeInheritedPermissions.Visible = False
             chkIncludeMember.Visible = False
             chkIncludeMembership.Visible = False
             chkIncludeSid.Visible = False
             Me.chkHighlightItems.Visible = False
-            Me.Frame4.Visible = False
+            Me.GroupBox3.Visible = False
             Me.chkHighlightItems.Checked = False
             chkIncludeMember.Checked = False
             chkIncludeMembership.Checked = False
             chkIncludeSid.Checked = False
             If NextStepIndex > 2 Then
-                Label281.Visible = False
+                chkIncludefiles.Visible = False
             End If
         Else
             chkHighlightItems.Visible = True
-            Me.Frame4.Visible = True
+            Me.GroupBox3.Visible = True
         End If
         ' An unchecked filter discards the conditions, so none are stored.
         If chkFilterUsers.Checked = False Then
             Me.FilterConditions = String.Empty
         Else
-            txtFilterCondition.Enabled = True
+            btnFilter.Enabled = True
         End If
         ' The default field list is loaded only in Create mode and only while CustomFields is
         ' empty. Edit keeps the saved fields.
@@ -121,9 +121,9 @@ Partial Friend Class ReportWizardForm
             End If
         End If
         chkValidateError.Visible = True
-        ValidationResultNew.Visible = True
-        comError.Visible = True
-        Label450.Visible = True
+        optSkipDataCollection.Visible = True
+        optCollectData.Visible = True
+        Label31.Visible = True
         If Me.ReportCategoryName <> "Report210" Then
             chkHighlightItems.Visible = True
         End If
@@ -142,7 +142,7 @@ Partial Friend Class ReportWizardForm
             _taskDetails.m_strTaskParameters = Trim(Me.TxtTaskName.Text)
             My.Forms.MainForm.msg.Text = "Saving task details..."
             Dim blnResult As Boolean
-            blnResult = SaveTaskSettings(gTaskSettings.Mode)
+            blnResult = SaveTask(gTaskSettings.Mode)
             gTaskSettings.TaskError = Not blnResult
             If gTaskSettings.Mode = "Create" Then
                 RegisterNewTask(Trim(Me.TxtTaskName.Text), IsCancelled)
@@ -157,7 +157,7 @@ Partial Friend Class ReportWizardForm
             End If
             ' IsDomainReport is set on every visit to step 2.
             If Me.IsDomainReport Then
-                SaveReportSelection(Trim(Me.TxtTaskName.Text), tvwReports.SelectedNode.Name, IsCancelled, False, tvwReports.SelectedNode.Text, tvwReports.SelectedNode.Text)
+                ReportHelpers.SaveTaskReport(Trim(Me.TxtTaskName.Text), tvwReports.SelectedNode.Name, tvwReports.SelectedNode.Text, SecondaryStep)
             End If
             chkShow = CBool(IIf(gTaskSettings.TaskType = ReportHelpers.TaskKind.TaskTypeStandard, True, False))
             If Me.tvwReports.SelectedNode IsNot Nothing Then
@@ -266,7 +266,7 @@ Partial Friend Class ReportWizardForm
                         ' Saved accounts are reloaded only in Edit mode and only when
                         ' IsMailEnabled is false.
                         If gTaskSettings.Mode = "Edit" And Not IsMailEnabled Then
-                            ReportHelpers.LoadAccountsListForScanProfilePowerExport(grdAccounts, Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"), StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo"))
+                            ReportHelpers.LoadAccountsListForScanProfilePowerExport(grdSelectedAccounts, Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"), StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo"))
                             RefreshAccountsList()
                         End If
                     End If
@@ -279,11 +279,11 @@ Partial Friend Class ReportWizardForm
                     If blnRefreshShares Then
                         ClearShareSelection(tvwReports.SelectedNode.Name)
                     End If
-                    LoadShareList(grdShares, tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), SelectedAccountsCollection, StartupModule.GObj_DataHandler.GetTableResName("Enumerator"))
+                    LoadShareList(grdFolders, tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), SelectedAccountsCollection, StartupModule.GObj_DataHandler.GetTableResName("Enumerator"))
                     ' The saved share selection is applied only on the first visit; later visits
                     ' skip it.
                     If Not IsFolderSelected Then
-                        LoadSelectedShares(grdShares, tvwReports.SelectedNode.Name, SelectedAccountsCollection)
+                        LoadSelectedShares(grdFolders, tvwReports.SelectedNode.Name, SelectedAccountsCollection)
                         IsFolderSelected = True
                     End If
                     UpdateShareListButtons()
@@ -304,9 +304,9 @@ Partial Friend Class ReportWizardForm
                     If blnRefreshShares Then
                         ClearShareSelection(tvwReports.SelectedNode.Name)
                     End If
-                    LoadShareList(grdShares, tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), SelectedAccountsCollection, StartupModule.GObj_DataHandler.GetTableResName("Enumerator"))
+                    LoadShareList(grdFolders, tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), SelectedAccountsCollection, StartupModule.GObj_DataHandler.GetTableResName("Enumerator"))
                     If Not IsFolderSelected Then
-                        LoadSelectedShares(grdShares, tvwReports.SelectedNode.Name, SelectedAccountsCollection)
+                        LoadSelectedShares(grdFolders, tvwReports.SelectedNode.Name, SelectedAccountsCollection)
                         IsFolderSelected = True
                     End If
                     UpdateShareListButtons()
@@ -316,8 +316,8 @@ Partial Friend Class ReportWizardForm
                     IsAccountSelected = True
                 ElseIf Me.IsServerReport Then
                     fravalidateerrors.Visible = True
-                    If ValidationResultNew.Checked = False Then
-                        comError.Checked = True
+                    If optSkipDataCollection.Checked = False Then
+                        optCollectData.Checked = True
                     End If
                 End If
             Case 4
@@ -329,7 +329,7 @@ Partial Friend Class ReportWizardForm
                 End If
                 If Me.IsShareReport Then
                     fravalidateerrors.Visible = True
-                    comError.Checked = True
+                    optCollectData.Checked = True
                 End If
             Case 5
                 If Me.IsShareReport Then
@@ -370,7 +370,7 @@ Partial Friend Class ReportWizardForm
                     Me.TxtTaskName.Focus()
                 End If
                 If Me.IsServerReport Then
-                    SaveShareSelection(grdShares, tvwReports.SelectedNode.Name, Trim(TxtTaskName.Text), SelectedAccountsCollection, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"), StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo"))
+                    ReportHelpers.SaveTaskShares(grdFolders, Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name)
                     ' And binds tighter than Or, and neither short-circuits. Highlight is on if
                     ' chkHighlightItems is checked, or if errors are selected and included.
                     ' SelectedErrors must not be Nothing, because .Length is always evaluated.
@@ -405,16 +405,16 @@ Partial Friend Class ReportWizardForm
                     If Me.ReportCategoryName = "Report210" Then
                         Me.chkHideIdenticalPermissions.Checked = False
                     End If
-                    ' chkValidateError is stored as "Y"/"N", and comError is stored inverted:
+                    ' chkValidateError is stored as "Y"/"N", and optCollectData is stored inverted:
                     ' checked saves "N".
-                    ReportHelpers.SaveFolderPermBuiltinReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"), StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), Me.tvwReports.SelectedNode.Name, (chkHideIdenticalPermissions.CheckState = System.Windows.Forms.CheckState.Checked), StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo"), (Me.chkIncludeMembership.CheckState = System.Windows.Forms.CheckState.Checked), (Me.chkIncludeSid.CheckState = System.Windows.Forms.CheckState.Checked), IIf(Me.chkValidateError.Checked, "Y", "N"), IIf(Me.comError.Checked = True, "N", "Y"), Me.ValidationMailServer, Me.ValidationMailSubject, Me.ValidationMailBody, Me.ValidationFromAddress, Me.ValidationToAddress, blnIsHighlight, Me.SelectedErrors, Me.SelectedPermissions, Me.SelectedAccountcategory, Me.chkIncludeErrors.Checked, Me.Label311.Checked, Me.FilterConditions, Me.CustomFields, Me.chkIncludeMember.CheckState = CheckState.Checked, Me.UnknownAccounts, Me.DisabledAccounts, Me.ExpiredAccounts, Me.Label281.CheckState = System.Windows.Forms.CheckState.Checked)
+                    ReportHelpers.SaveFolderPermBuiltinReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"), StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), Me.tvwReports.SelectedNode.Name, (chkHideIdenticalPermissions.CheckState = System.Windows.Forms.CheckState.Checked), StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo"), (Me.chkIncludeMembership.CheckState = System.Windows.Forms.CheckState.Checked), (Me.chkIncludeSid.CheckState = System.Windows.Forms.CheckState.Checked), IIf(Me.chkValidateError.Checked, "Y", "N"), IIf(Me.optCollectData.Checked = True, "N", "Y"), Me.ValidationMailServer, Me.ValidationMailSubject, Me.ValidationMailBody, Me.ValidationFromAddress, Me.ValidationToAddress, blnIsHighlight, Me.SelectedErrors, Me.SelectedPermissions, Me.SelectedAccountcategory, Me.chkIncludeErrors.Checked, Me.chkExcludeInheritedPermissions.Checked, Me.FilterConditions, Me.CustomFields, Me.chkIncludeMember.CheckState = CheckState.Checked, Me.UnknownAccounts, Me.DisabledAccounts, Me.ExpiredAccounts, Me.chkIncludefiles.CheckState = System.Windows.Forms.CheckState.Checked)
                     ShowSummary()
                     Me.fraSummary.Visible = True
                     Me.txtSchedule.Focus()
                 End If
             Case 7
                 If Me.IsShareReport Then
-                    SaveShareSelection(grdShares, tvwReports.SelectedNode.Name, Trim(TxtTaskName.Text), SelectedAccountsCollection, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"), StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo"))
+                    ReportHelpers.SaveTaskShares(grdFolders, Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name)
 
                     If chkHighlightItems.Checked = True Or Me.SelectedErrors.Length > 0 And chkIncludeErrors.Checked = True Then
                         blnIsHighlight = True
@@ -444,8 +444,8 @@ Partial Friend Class ReportWizardForm
                     End If
 
 
-                    ReportHelpers.SaveFolderPermBuiltinReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"), StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), Me.tvwReports.SelectedNode.Name, (chkHideIdenticalPermissions.CheckState = System.Windows.Forms.CheckState.Checked), StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo"), (Me.chkIncludeMembership.CheckState = System.Windows.Forms.CheckState.Checked), (Me.chkIncludeSid.CheckState = System.Windows.Forms.CheckState.Checked), IIf(Me.chkValidateError.Checked, "Y", "N"), IIf(Me.comError.Checked = True, "N", "Y"), Me.ValidationMailServer, Me.ValidationMailSubject, Me.ValidationMailBody, Me.ValidationFromAddress, Me.ValidationToAddress, blnIsHighlight, Me.SelectedErrors, Me.SelectedPermissions, Me.SelectedAccountcategory, Me.chkIncludeErrors.Checked, Me.Label311.Checked, Me.FilterConditions, Me.CustomFields, Me.chkIncludeMember.CheckState = System.Windows.Forms.CheckState.Checked, Me.UnknownAccounts, Me.DisabledAccounts, Me.ExpiredAccounts, Me.Label281.CheckState = System.Windows.Forms.CheckState.Checked)
-                    SaveReportDisplayOptions(Trim(Me.TxtTaskName.Text), Me.tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"), StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo"), Me.chkHideIdenticalPermissions.Checked)
+                    ReportHelpers.SaveFolderPermBuiltinReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"), StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), Me.tvwReports.SelectedNode.Name, (chkHideIdenticalPermissions.CheckState = System.Windows.Forms.CheckState.Checked), StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo"), (Me.chkIncludeMembership.CheckState = System.Windows.Forms.CheckState.Checked), (Me.chkIncludeSid.CheckState = System.Windows.Forms.CheckState.Checked), IIf(Me.chkValidateError.Checked, "Y", "N"), IIf(Me.optCollectData.Checked = True, "N", "Y"), Me.ValidationMailServer, Me.ValidationMailSubject, Me.ValidationMailBody, Me.ValidationFromAddress, Me.ValidationToAddress, blnIsHighlight, Me.SelectedErrors, Me.SelectedPermissions, Me.SelectedAccountcategory, Me.chkIncludeErrors.Checked, Me.chkExcludeInheritedPermissions.Checked, Me.FilterConditions, Me.CustomFields, Me.chkIncludeMember.CheckState = System.Windows.Forms.CheckState.Checked, Me.UnknownAccounts, Me.DisabledAccounts, Me.ExpiredAccounts, Me.chkIncludefiles.CheckState = System.Windows.Forms.CheckState.Checked)
+                    ReportHelpers.SaveReportDisplayOptions(Trim(Me.TxtTaskName.Text), Me.tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"), StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo"), Me.chkHideIdenticalPermissions.Checked)
                     ShowSummary()
                     Me.fraSummary.Visible = True
                     Me.txtSchedule.Focus()

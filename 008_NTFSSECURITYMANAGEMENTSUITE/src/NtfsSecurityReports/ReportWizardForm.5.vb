@@ -429,7 +429,7 @@ Partial Class ReportWizardForm
                         End If
                     End If
                 End If
-                Call SearchSharesSubNodesUsers(trnSharenode, blnIsCanelled, blnCollect)
+                Call SearchSharesSubNodes(trnSharenode, blnIsCanelled, blnCollect)
             Next
         Catch oExp As Exception
             ' Any exception stops the loop and is only logged.

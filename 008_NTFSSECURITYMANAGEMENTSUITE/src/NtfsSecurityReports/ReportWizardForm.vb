@@ -288,7 +288,7 @@ Namespace NtfsSecurityReports
         ''' </summary>
         Private SelectedReportsCollection As Microsoft.VisualBasic.Collection
         Private PrimaryStep As ExportSettings
-        Private SecondaryStep As ExportSettings
+        Private SecondaryStep As New ExportSettings
         ''' <summary>
         ''' The step index fields from here to WizardStepCount all start at 0 until assigned. An
         ''' index that was never set therefore looks the same as one deliberately set to 0.
