@@ -26,6 +26,7 @@ Partial Friend Class PowerExportForm
         Next
         objRoot.Expand()
         tvwReports.SelectedNode = objRoot.Nodes(0)
+        ReportHelpers.InitializeTaskGrids(grdFolders, grdSelectedAccounts)
         If gTaskSettings.Mode <> "Create" Then TxtTaskName.Text = gTaskSettings.TaskName
         txtExportPath.Text = mGlob.CurrentPath("Export", True)
         cbofileformat.SelectedIndex = 0
@@ -104,9 +105,11 @@ Partial Friend Class PowerExportForm
 
     ''' <summary>The task's saved shares (edit mode) in the shares grid.</summary>
     Private Sub LoadAccountsListtoGrid(ByVal objGrid As DataGridView, ByVal strReportID As String, ByVal objShares As Collection)
-        objGrid.Rows.Clear()
+        Do While objGrid.Rows.Count > 1
+            objGrid.Rows.RemoveAt(1)
+        Loop
         For Each strPath As String In ReportHelpers.GetTaskShares(gTaskSettings.TaskName, strReportID)
-            objGrid.Rows(objGrid.Rows.Add()).Cells(0).Value = strPath
+            objGrid.Rows.Add(strPath, True, "All", "Edit...", "Remove")
         Next
     End Sub
 

@@ -175,5 +175,30 @@ Partial Module ReportHelpers
         CloseTaskTable(objConn, objRs)
     End Sub
 
+    ''' <summary>
+    ''' The Power Export forms' share grid (path, include sub-folders, level, options link, remove
+    ''' link) and account grid (name, type, remove link), each starting with its "Click here" row.
+    ''' </summary>
+    Public Sub InitializeTaskGrids(ByVal objFolderGrid As DataGridView, ByVal objAccountGrid As DataGridView)
+        For Each objGrid As DataGridView In New DataGridView() {objFolderGrid, objAccountGrid}
+            InitializeDataGridView(objGrid)
+            objGrid.Rows.Clear()
+            objGrid.Columns.Clear()
+        Next
+        For Each strColumn As String In New String() {"Server/Shared Folder path", "Include sub-folders", "Folder level", "Folder options", "Remove"}
+            objFolderGrid.Columns.Add(strColumn, strColumn)
+        Next
+        For Each strColumn As String In New String() {"Account Name", "Account Type", "Remove"}
+            objAccountGrid.Columns.Add(strColumn, strColumn)
+        Next
+        objFolderGrid.Rows.Add("Click here to add server or shared folder")
+        objAccountGrid.Rows.Add("Click here to add user or group accounts")
+        For Each objGrid As DataGridView In New DataGridView() {objFolderGrid, objAccountGrid}
+            objGrid.Rows(0).Cells(0).Style.ForeColor = Color.Blue
+            objGrid.Rows(0).Cells(0).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
+            objGrid.ClearSelection()
+        Next
+    End Sub
+
 End Module
 End Namespace

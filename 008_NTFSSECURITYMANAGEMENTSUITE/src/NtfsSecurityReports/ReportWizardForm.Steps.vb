@@ -10,6 +10,7 @@ Partial Friend Class ReportWizardForm
 #Region "Wizard navigation"
 
     Private Sub OnFormLoad(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+        ReportHelpers.InitializeTaskGrids(grdFolders, grdSelectedAccounts)
         InitializeScheduleForm(sender, e)
     End Sub
 
@@ -290,7 +291,9 @@ Partial Friend Class ReportWizardForm
     End Function
 
     Private Sub ClearShareSelection(ByVal strReportID As String)
-        grdFolders.Rows.Clear()
+        Do While grdFolders.Rows.Count > 1
+            grdFolders.Rows.RemoveAt(1)
+        Loop
         IsFolderSelected = False
     End Sub
 
@@ -313,8 +316,8 @@ Partial Friend Class ReportWizardForm
     End Sub
 
     Private Sub UpdateShareListButtons()
-        cmdRemove.Enabled = grdFolders.Rows.Count > 0
-        cmdEditFolderSettings.Enabled = grdFolders.Rows.Count > 0
+        cmdRemove.Enabled = grdFolders.Rows.Count > 1
+        cmdEditFolderSettings.Enabled = grdFolders.Rows.Count > 1
     End Sub
 
 #End Region
