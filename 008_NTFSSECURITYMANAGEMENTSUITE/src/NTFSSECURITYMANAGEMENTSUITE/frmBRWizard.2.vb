@@ -237,7 +237,7 @@ Partial Public Class frmBRWizard
 
         ' The server selection button is shown only in application impersonation mode, and is
         ' enabled only when optDomServers1 is checked.
-        If ADConnectionManager.EnumerationMode = EnumerationConnectMode.ApplicationImpersonate Then
+        If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
             ServerSelectButton.Visible = True
             If optDomServers1.Checked = True Then
                 ServerSelectButton.Enabled = True

@@ -37,7 +37,7 @@ Partial Public Class frmBRWizard
             End If
         End If
     End Sub
-    Private Sub EditProfile(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdEditProfile.Click
+    Private Sub EditProfile(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ActionButton.Click
         Dim profileName As String = String.Empty
         Dim returnValue As String = String.Empty
         Try
@@ -52,7 +52,7 @@ Partial Public Class frmBRWizard
             Call mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmBRWizard", "Editprofile_Click")
         End Try
     End Sub
-    Private Sub CreateProfile(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdNewProfile.Click
+    Private Sub CreateProfile(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SecondActionButton.Click
         Dim profileName As String = String.Empty
         Dim returnValue As String = String.Empty
         Try

@@ -94,7 +94,7 @@ Partial Public Class frmBRWizard
     ''' </summary>
     Public Sub GetDomServerForEnumeration(ByRef varServer As Object, ByRef varDomain As Object, ByRef varAdServerList As Object, ByRef iServerCounter As Short, ByRef iDomainCounter As Short, ByRef varDomUserName As Object, ByRef varDomPass As Object, ByRef varServerUserName As Object, ByRef VarServerPassword As Object)
         Try
-            If ADConnectionManager.EnumerationMode = eEnumMode.eForestMode Then
+            If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
                 Dim varDomainList, varDomainsList As Object
                 varDomainList = New Object
                 varDomainsList = New Object
@@ -117,7 +117,7 @@ Partial Public Class frmBRWizard
                 ADTableZap(varDomain)
                 Return
 
-            ElseIf ADConnectionManager.EnumerationMode = eEnumMode.eDomainsMode Then
+            ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                 ' Report1 and Report4 get domain names without credentials.
                 If _reportSelection.ReportKey = "Report1" Or _reportSelection.ReportKey = "Report4" Then
                     Dim varDomainsListSinElem, varDomainSinList As Object

@@ -32,7 +32,6 @@ Partial Public Class frmBRWizard
     Friend WithEvents PictureBox2 As System.Windows.Forms.PictureBox
     Friend WithEvents Sep1 As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents Sep2 As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents editprofile As System.Windows.Forms.Button
     Friend WithEvents newprofile As System.Windows.Forms.Button
     Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
     Friend WithEvents cmdInfo As System.Windows.Forms.Button

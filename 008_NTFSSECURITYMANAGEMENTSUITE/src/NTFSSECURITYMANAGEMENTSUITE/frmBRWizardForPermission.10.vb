@@ -131,11 +131,11 @@ Partial Public Class frmBRWizardForPermission
 
     End Sub
 
-    Private Sub ShowUserProfileTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdUserProfileTip.Click
+    Private Sub ShowUserProfileTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles ClearButton.Click
         ReportHelpers.ShowTipForUserProfile(HintToolTip, TargetComboBox, TargetComboBox)
     End Sub
 
-    Private Sub ShowShareProfileTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdShareProfileTip.Click
+    Private Sub ShowShareProfileTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles ValidateButton.Click
         ReportHelpers.ShowTipForUserProfile(HintToolTip, ScopeComboBox, ScopeComboBox)
     End Sub
 

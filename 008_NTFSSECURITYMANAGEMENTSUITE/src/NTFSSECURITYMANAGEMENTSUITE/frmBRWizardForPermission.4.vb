@@ -88,9 +88,9 @@ Partial Public Class frmBRWizardForPermission
 
             ' Only the Access and SQL Server back ends get a table check; any other value skips
             ' it.
-            If ADConnectionManager.BackEndDatabase = Enumerations.BackEndDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = Enumerations.BackEndDatabase.MSSQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
@@ -158,9 +158,9 @@ Partial Public Class frmBRWizardForPermission
                 sCount = sCount + 1
             End While
 
-            If ADConnectionManager.BackEndDatabase = Enumerations.BackEndDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = Enumerations.BackEndDatabase.MSSQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
@@ -204,9 +204,9 @@ Partial Public Class frmBRWizardForPermission
             sSharedFolderNamestring = "(" & Strings.Left(sSharedFolderNamestring, Len(sSharedFolderNamestring) - 1) & ")"
 
             cnObject = CreateObject("ADODB.Connection")
-            If (OpenConnection(cnObject, key)) Then
+            If (ReportHelpers.OpenConnection(cnObject, key)) Then
                 rsObject = CreateObject("ADODB.Recordset")
-                If (OpenRecordSet(rsObject, "Select * from [tblShares] where [ServerName] in " & sSharedFolderNamestring, cnObject, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)) Then
+                If (ReportHelpers.OpenRecordSet(rsObject, "Select * from [tblShares] where [ServerName] in " & sSharedFolderNamestring, cnObject, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)) Then
 
                     Do While Not rsObject.EOF
 
@@ -215,9 +215,9 @@ Partial Public Class frmBRWizardForPermission
                         Call AddShareRow(dgvSharedFolderList, rsObject("Share Path").Value, _selectedShares, rsObject("DomainName").Value)
                         rsObject.MoveNext()
                     Loop
-                    CloseRecordset(rsObject, True)
+                    ReportHelpers.CloseRecordset(rsObject, True)
                 End If
-                CloseConnection(cnObject)
+                ReportHelpers.CloseConnection(cnObject)
             End If
         End If
 

@@ -45,7 +45,7 @@ Partial Public Class frmBRWizardForPermission
                     strSearchByName = Mid(strSearchByName, InStr(strSearchByName, "\") + 1)
                 End If
                 PrepareUserGroupEnumeration()
-                BuildAccountFilter(Me.lvwAccountsList, strSearchByName, IIf(BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                BuildAccountFilter(Me.lvwAccountsList, strSearchByName, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")))
             End If
         ElseIf AllAccountsRadio.Checked Then
             ' The placeholder entry means no profile was chosen, so no computers are loaded and
@@ -53,7 +53,7 @@ Partial Public Class frmBRWizardForPermission
             If Me.SettingsComboBox.SelectedItem.ToString <> "--Select a Profile--" Then
                 Call GetComputerListView(Me.SettingsComboBox.SelectedItem.ToString, lststrComputerList)
                 Dim lststrTrusteesInReport As New List(Of String)
-                FindUnreportedHosts(lststrComputerList, "Reports-Enumeration-UserGroups", (IIf(BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))), lststrTrusteesInReport)
+                FindUnreportedHosts(lststrComputerList, "Reports-Enumeration-UserGroups", (IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))), lststrTrusteesInReport)
                 If lststrTrusteesInReport.Count > 0 Then
                     PrepareEnumerationTables(lststrTrusteesInReport)
                 End If
@@ -64,9 +64,9 @@ Partial Public Class frmBRWizardForPermission
         ' Both modes rebuild the list from the Enumerator database, which is picked by
         ' BackEndDatabase: 0 uses DbName and any other value uses SingleSQLDbName.
         If FolderModeRadio.Checked Then
-            BuildAccountFilter(Me.lvwAccountsList, strSearchByName, (IIf(BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))))
+            BuildAccountFilter(Me.lvwAccountsList, strSearchByName, (IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))))
         Else
-            BuildAccountTypeFilter(Me.lvwAccountsList, lststrComputerList, (IIf(BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))))
+            BuildAccountTypeFilter(Me.lvwAccountsList, lststrComputerList, (IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))))
         End If
     End Sub
 
@@ -357,18 +357,18 @@ ErrHandler:
         Dim errSource As String = String.Empty
         Dim strHostName As String
 
-        If BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = 0 Then
             objConnection = CreateObject("ADODB.Connection")
-            blnOpen = OpenConnection(objConnection, GObj_DataHandler.DbName("Reports"))
-        ElseIf BackEndDatabase = 1 Then
-            blnOpen = OpenDBConnectionEx(objConnection, GObj_DataHandler.SingleSQLDbName("Reports"))
+            blnOpen = ReportHelpers.OpenConnection(objConnection, GObj_DataHandler.DbName("Reports"))
+        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            blnOpen = ReportHelpers.OpenDBConnectionEx(objConnection, GObj_DataHandler.SingleSQLDbName("Reports"))
             errSource = GObj_DataHandler.GetTableResName("Reports")
         End If
         If blnOpen Then
-            If BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = 0 Then
                 objRecordset = CreateObject("ADODB.Recordset")
-                blnIsRecordSetOpen = OpenRecordSet(objRecordset, "Select * from tblHostsListForObjectEnum where [Report Name] = " & Quotes(reportKey), objConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
-            ElseIf BackEndDatabase = 1 Then
+                blnIsRecordSetOpen = ReportHelpers.OpenRecordSet(objRecordset, "Select * from tblHostsListForObjectEnum where [Report Name] = " & Quotes(reportKey), objConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
+            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                 ' The SQL back end prefixes the table with the shared table name and the Reports
                 ' resource name.
                 blnIsRecordSetOpen = OpenRecordsetEx(objConnection, objRecordset, "Select * from [" & GetSQLTablesName() & errSource & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(reportKey))
@@ -384,16 +384,16 @@ ErrHandler:
                     End If
                     objRecordset.MoveNext()
                 End While
-                If BackEndDatabase = 0 Then
-                    CloseRecordset(objRecordset, True)
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    ReportHelpers.CloseRecordset(objRecordset, True)
                 Else
-                    CloseRecordsetEx(objRecordset)
+                    ReportHelpers.CloseRecordsetEx(objRecordset)
                 End If
             End If
-            If BackEndDatabase = 0 Then
-                CloseConnection(objConnection)
+            If ADConnectionManager.BackEndDatabase = 0 Then
+                ReportHelpers.CloseConnection(objConnection)
             Else
-                CloseDBConnectionEx(objConnection)
+                ReportHelpers.CloseDBConnectionEx(objConnection)
             End If
         End If
     End Sub
@@ -420,13 +420,13 @@ ErrHandler:
                 Else
                     strHostName = Mid(itmreportKey, 2)
                 End If
-                If BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
                     ' Status rows store the source as a UNC host, for example "\\srv01".
                     strSQL = "Select * from [" & "tblStatus] where " & "[Src]" & " = " & Quotes("\\" & strHostName) & "  And " & "[" & "ReportName" & "]" & " = " & Quotes(strTableName)
                 Else
                     strSQL = "Select * from [" & GetSQLTablesName() & "BRtblStatus] where " & "[Src]" & " = " & Quotes("\\" & strHostName) & "  And " & "[" & "ReportName" & "]" & " = " & Quotes(strTableName)
                 End If
-                If Not HasData(strSQL, strFolderName) Then
+                If Not ReportHelpers.HasData(strSQL, strFolderName) Then
                     blnStatusMissing = True
                     GoTo ExitNow
                 End If

@@ -73,7 +73,7 @@ Partial Public Class frmBRWizardForPermission
             lstvwlist.Rows(0).Selected = True
         End If
     End Sub
-    Private Sub ConfirmReportSelection(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdShareSelection.Click
+    Private Sub ConfirmReportSelection(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles AddServer.Click
         ' Errors are resumed, so a failure while opening the dialog still reaches the
         ' Finish-button update at the end.
         On Error Resume Next

@@ -114,7 +114,7 @@ Partial Public Class frmBRWizardForPermission
     End Sub
 
 
-    Private Sub ShowAccountNameTooltip(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAccountHelp.Click
+    Private Sub ShowAccountNameTooltip(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ApplyButton.Click
 
         ShowToolTip("Enter user or group account names for which you" & vbCrLf & _
                                         "would like to view permissions on files/folders. " & vbCrLf & vbCrLf & _
@@ -159,7 +159,7 @@ Partial Public Class frmBRWizardForPermission
         HelpToolTip.RemoveAll()
     End Sub
 
-    Private Sub OnCreateProfileClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBRClearAndCreate.Click
+    Private Sub OnCreateProfileClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BackButton.Click
         Try
             ' Any exception from creating a profile is discarded and nothing is logged.
             NtfsSecurityReports.ReportHelpers.CreateAccountProfile(PermissionComboBox)
@@ -180,7 +180,7 @@ Partial Public Class frmBRWizardForPermission
         End If
     End Sub
 
-    Private Sub OnEditProfileClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBREditAndSaveProfiles.Click
+    Private Sub OnEditProfileClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NextButton.Click
         Dim strSelectedProfile As String = String.Empty
         Dim strSelectedFilter As String = String.Empty
         Try
@@ -522,7 +522,7 @@ Error_Handler:
     End Sub
 
 
-    Private Sub OnLoadAccountsDialogClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdLoadDomainAccounts.Click
+    Private Sub OnLoadAccountsDialogClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportButton.Click
         Dim objSelectDomainForm As New frmAccLoadDlg
         Dim Dresult As DialogResult
         Dresult = Nothing

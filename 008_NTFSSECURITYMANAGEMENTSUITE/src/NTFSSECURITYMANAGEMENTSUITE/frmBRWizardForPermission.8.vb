@@ -23,11 +23,11 @@ Partial Public Class frmBRWizardForPermission
                     For Each strDCServer As String In SelectedDC.Keys
                         ' Both backends share the same "Enumerator" key; only the lookup differs,
                         ' local file name versus SQL database name.
-                        strDBName = IIf(ADConnectionManager.BackEndDatabase = LocalSystem, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))
+                        strDBName = IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))
                         AddDCAllAccountsListToListView(strDCServer, strDBName)
                     Next
                     For Each strWksServer As String In SelectedWk.Keys
-                        strDBName = IIf(ADConnectionManager.BackEndDatabase = LocalSystem, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))
+                        strDBName = IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))
                         AddAllWksAccountsListToListView(strWksServer, strDBName)
                     Next
 
@@ -124,15 +124,15 @@ Partial Public Class frmBRWizardForPermission
         Dim strQuery As String = String.Empty
         Dim dbConn As Object, RS As Object
         dbConn = Nothing : RS = Nothing
-        If ADConnectionManager.BackEndDatabase = LocalSystem Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' Server names are stored with a leading "\\", so server "FS01" matches the value
             ' "\\FS01".
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
-        ElseIf ADConnectionManager.BackEndDatabase = SingleSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & ADConnectionManager.GetSQLTablesName() & strDBName & "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
         End If
 
-        If ADConnectionManager.BackEndDatabase = LocalSystem Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             dbConn = CreateObject("ADODB.Connection")
             RS = CreateObject("ADODB.Recordset")
             If ReportHelpers.OpenConnection(dbConn, strDBName) = True Then
@@ -158,7 +158,7 @@ Partial Public Class frmBRWizardForPermission
             ' On the local database this close runs even when the open failed; on SQL it runs only
             ' after a successful open.
             ReportHelpers.CloseConnection(dbConn)
-        ElseIf ADConnectionManager.BackEndDatabase = SingleSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If (ReportHelpers.OpenDBConnectionEx(dbConn, strDBName)) Then
                 If mGlob.OpenRecordsetEx(dbConn, RS, strQuery) = True Then
                     While Not RS.EOF
@@ -214,13 +214,13 @@ Partial Public Class frmBRWizardForPermission
         Dim dbConn As Object, RS As Object
 
         dbConn = Nothing : RS = Nothing
-        If ADConnectionManager.BackEndDatabase = LocalSystem Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
-        ElseIf ADConnectionManager.BackEndDatabase = SingleSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
         End If
 
-        If ADConnectionManager.BackEndDatabase = LocalSystem Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             dbConn = CreateObject("ADODB.Connection")
             RS = CreateObject("ADODB.Recordset")
             If ReportHelpers.OpenConnection(dbConn, strDBName) = True Then
@@ -236,7 +236,7 @@ Partial Public Class frmBRWizardForPermission
                 End If
             End If
             ReportHelpers.CloseConnection(dbConn)
-        ElseIf ADConnectionManager.BackEndDatabase = SingleSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If (ReportHelpers.OpenDBConnectionEx(dbConn, strDBName)) Then
                 If mGlob.OpenRecordsetEx(dbConn, RS, strQuery) = True Then
                     While Not RS.EOF

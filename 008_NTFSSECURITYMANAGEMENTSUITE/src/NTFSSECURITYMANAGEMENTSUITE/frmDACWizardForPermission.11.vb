@@ -90,11 +90,11 @@ Partial Public Class frmDACWizardForPermission
         End Try
     End Sub
 
-    Private Sub ShowSavedProfileTip(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdTipForUserProf.Click
+    Private Sub ShowSavedProfileTip(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles _cmdMoveDown.Click
         NtfsSecurityReports.ReportHelpers.ShowTipForUserProfile(ToolTipFolder, CmbTargetType, CmbTargetType)
     End Sub
 
-    Private Sub ShowShareProfileTip(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdTipForScanProf.Click
+    Private Sub ShowShareProfileTip(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles _cmdCancelScan.Click
         NtfsSecurityReports.ReportHelpers.ShowTipForUserProfile(ToolTipFolder, CmbInheritance, CmbInheritance)
     End Sub
 
@@ -390,7 +390,7 @@ Partial Public Class frmDACWizardForPermission
         End Try
     End Sub
 
-    Private Sub PopulateDomainTree(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CmdBindOptions.Click
+    Private Sub PopulateDomainTree(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ActionButton.Click
         Dim strDefaultDomain As String = ""
         Dim blnAuthReq As Boolean = False
         ADConnectionManager.GetBindingOptions(strDefaultDomain, blnAuthReq, Nothing, True)

@@ -65,7 +65,7 @@ Partial Public Class frmDACWizardForPermission
                 ' A domain whose ImageKey is "domainerror" is handled like an unchecked one. Only
                 ' servers selected beneath it are collected.
                 If objTvwDomNode.Checked = True AndAlso Not objTvwDomNode.ImageKey = "domainerror" Then
-                    If ADConnectionManager.EnumerationMode = EnumerationModeType.None Then
+                    If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                         Do While objTvwSubNode IsNot Nothing
                             GetSelectedServersInTreeView(objTvwSubNode, htServer)
                             objTvwSubNode = objTvwSubNode.NextNode()
@@ -90,7 +90,7 @@ Partial Public Class frmDACWizardForPermission
                             varDomainPassword(_domainCount - 1) = strDomainPassword
 
                         End If
-                    ElseIf ADConnectionManager.EnumerationMode = EnumerationModeType.FastScan Then
+                    ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
                         Dim ht As New Dictionary(Of String, String)
                         ADConnectionManager.ShowStatusForAllDomains(objTvwDomNode.Text, ht)
                         ht = ADConnectionManager.DomainMachines
@@ -182,7 +182,7 @@ Partial Public Class frmDACWizardForPermission
             End If
 
 
-            If ADConnectionManager.EnumerationMode = EnumerationModeType.FastScan Then
+            If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
                 If (_reportSelection.ReportKey = "Report2" Or
                                 _reportSelection.ReportKey = "Report3" Or
                                 _reportSelection.ReportKey = "Report5" Or
@@ -198,7 +198,7 @@ Partial Public Class frmDACWizardForPermission
 
                 End If
 
-            ElseIf ADConnectionManager.EnumerationMode = EnumerationModeType.FastScan And
+            ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration And
                     (_reportSelection.ReportKey = "Report1" Or
                     _reportSelection.ReportKey = "Report4") Then
                 Call ADTableZap(varDomain)
@@ -214,7 +214,7 @@ Partial Public Class frmDACWizardForPermission
                 ' Both branches handle None mode the same way. They differ in FastScan mode, where
                 ' Report1 and Report4 take domain names only.
                 If _isProcessing = False Then
-                    If ADConnectionManager.EnumerationMode = EnumerationModeType.None Then
+                    If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                         _domainCount = _domainCount + 1
                         ReDim Preserve varDomain(_domainCount)
                         varDomain(_domainCount - 1) = objTvwDomNode.Text
@@ -228,7 +228,7 @@ Partial Public Class frmDACWizardForPermission
                         varDomainUserName(_domainCount - 1) = strDomainUserName
                         varDomainPassword(_domainCount - 1) = strDomainPassword
 
-                    ElseIf ADConnectionManager.EnumerationMode = EnumerationModeType.FastScan Then
+                    ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
                         Dim ht As New Dictionary(Of String, String)
                         ADConnectionManager.ShowStatusForAllDomains(objTvwDomNode.Text, ht)
                         ' The dictionary passed in is replaced by
@@ -257,7 +257,7 @@ Partial Public Class frmDACWizardForPermission
                         Next
                     End If
                 Else
-                    If ADConnectionManager.EnumerationMode = EnumerationModeType.None Then
+                    If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                         _domainCount = _domainCount + 1
                         ReDim Preserve varDomain(_domainCount)
                         varDomain(_domainCount - 1) = objTvwDomNode.Text
@@ -271,7 +271,7 @@ Partial Public Class frmDACWizardForPermission
                         varDomainUserName(_domainCount - 1) = strDomainUserName
                         varDomainPassword(_domainCount - 1) = strDomainPassword
 
-                    ElseIf ADConnectionManager.EnumerationMode = EnumerationModeType.FastScan Then
+                    ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
 
                         If _reportSelection.ReportKey = "Report1" Or
                             _reportSelection.ReportKey = "Report4" Then
@@ -291,15 +291,15 @@ Partial Public Class frmDACWizardForPermission
             Loop
 
             ' In None mode, only lists that received entries are passed to ADTableZap.
-            If ADConnectionManager.EnumerationMode = EnumerationModeType.None Then
+            If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                 If _domainCount > 0 Then
                     Call ADTableZap(varDomain)
                 End If
                 If _serverCount > 0 Then
                     Call ADTableZap(varComputerName)
                 End If
-            ElseIf ADConnectionManager.EnumerationMode = EnumerationModeType.FastScan Then
-                If ADConnectionManager.EnumerationMode = EnumerationModeType.FastScan And Not (_reportSelection.ReportKey = "Report1" Or
+            ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
+                If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration And Not (_reportSelection.ReportKey = "Report1" Or
                                                                                           _reportSelection.ReportKey = "Report4") Then
                     If _reportSelection.ReportKey = "Report2" Or
                     _reportSelection.ReportKey = "Report3" Or
@@ -312,7 +312,7 @@ Partial Public Class frmDACWizardForPermission
                         Call ADTableZap(varComputerName)
                     End If
 
-                ElseIf ADConnectionManager.EnumerationMode = EnumerationModeType.FastScan And
+                ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration And
                     (_reportSelection.ReportKey = "Report1" Or
                      _reportSelection.ReportKey = "Report4") Then
                     Call ADTableZap(varDomain)

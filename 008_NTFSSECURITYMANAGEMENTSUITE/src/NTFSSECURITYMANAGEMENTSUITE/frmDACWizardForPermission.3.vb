@@ -174,7 +174,7 @@ Partial Public Class frmDACWizardForPermission
                 Else
                     ' Individual mode records the node text as a domain along with its own
                     ' credentials.
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = EnumerationOptions.Individualenumeration Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                         _domainCount = _domainCount + 1
                         ReDim Preserve strDomainList(_domainCount)
                         ReDim Preserve strDomainUname(_domainCount)
@@ -187,7 +187,7 @@ Partial Public Class frmDACWizardForPermission
                         NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetUserNamePasswordForDomain(tvnNode.Text, strUserName, strPassword)
                         strDomainUname(_domainCount - 1) = strUserName
                         strDomainPSwd(_domainCount - 1) = strPassword
-                    ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = EnumerationOptions.Bulkenumeration Then
+                    ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
                         Dim strallDomainMachines As New Dictionary(Of String, String)
                         ' The machine list is read back from DomainMachines, replacing the
                         ' dictionary passed in.

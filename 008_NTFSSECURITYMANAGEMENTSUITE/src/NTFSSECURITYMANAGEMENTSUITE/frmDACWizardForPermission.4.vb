@@ -41,7 +41,7 @@ Partial Public Class frmDACWizardForPermission
 
         ' Window drawing stays frozen until LockWindowUpdate(0) runs. Both closing branches
         ' release it, so any new exit path must release it too.
-        LockWindowUpdate(CInt(Me.Handle.ToInt32))
+        mGlob.LockWindowUpdate(CInt(Me.Handle.ToInt32))
 
         'for not targeted enuemration goes in this loop
         If (optDomServers2.Checked = True) Then
@@ -90,7 +90,7 @@ Partial Public Class frmDACWizardForPermission
                         Case "Report1", "Report4"
 
                         Case Else
-                            If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = EnumerationMode.ProfessionalData) Then
+                            If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION) Then
                                 _domainCount = _domainCount + 1
                                 ReDim Preserve objDomains(_domainCount)
                                 ReDim Preserve objDomUserName(_domainCount)
@@ -111,7 +111,7 @@ Partial Public Class frmDACWizardForPermission
                                     End If
                                     objTempNode = objTempNode.NextNode
                                 Loop
-                            ElseIf (NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = EnumerationMode.DataDomainForDCACL) Then
+                            ElseIf (NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration) Then
 
                                 Dim objDataDomainMachines As New Dictionary(Of String, String)
                                 NTFSSecurityManagementSuiteCommon.ADConnectionManager.ShowStatusForAllDomains(objParent.Text, objDataDomainMachines)
@@ -156,7 +156,7 @@ Partial Public Class frmDACWizardForPermission
                             End If
                     End Select
 
-                ElseIf (NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = EnumerationMode.ProfessionalData) OrElse (NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = EnumerationMode.DataDomainForDCACL) Then
+                ElseIf (NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION) OrElse (NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration) Then
                     Do Until objTempNode Is Nothing
                         If ((objTempNode.Checked = True) And (objTempNode.ImageKey <> "computererror")) Then
                             GetSelectedServersInTreeView(objTempNode, objDomainMachineMapping)
@@ -195,7 +195,7 @@ Partial Public Class frmDACWizardForPermission
                 Next
             End If
 
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = EnumerationMode.DataDomainForDCACL Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
                 Select Case _reportSelection.ReportKey
                     Case "Report2", "Report3", "Report5", "Report6", "Report7"
                         ADTableZap(objAdserverlist)
@@ -217,7 +217,7 @@ Partial Public Class frmDACWizardForPermission
                 ' collect only domain names and the other reports go through
                 ' GetAllInDomainServersFormat.
                 If (_isProcessing = False) Then 'If disabled reports targeted to enumerate data domain - Domain na
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = EnumerationMode.ProfessionalData Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                         _domainCount = _domainCount + 1
                         ReDim Preserve objDomains(_domainCount)
                         objDomains(_domainCount - 1) = objParent.Text
@@ -228,7 +228,7 @@ Partial Public Class frmDACWizardForPermission
                         NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetUserNamePasswordForDomain(objParent.Text, strname, strtempname2)
                         objDomUserName(_domainCount - 1) = strname
                         objDomPass(_domainCount - 1) = strtempname2
-                    ElseIf (NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = EnumerationMode.DataDomainForDCACL) Then
+                    ElseIf (NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration) Then
                         Dim objDataDomainMachines As New Dictionary(Of String, String)
                         NTFSSecurityManagementSuiteCommon.ADConnectionManager.ShowStatusForAllDomains(objParent.Text, objDataDomainMachines)
 
@@ -250,7 +250,7 @@ Partial Public Class frmDACWizardForPermission
 
                     End If
                 Else
-                    If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = EnumerationMode.ProfessionalData) Then
+                    If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION) Then
                         _domainCount = _domainCount + 1
                         ReDim Preserve objDomains(_domainCount)
                         objDomains(_domainCount - 1) = objParent.Text
@@ -261,7 +261,7 @@ Partial Public Class frmDACWizardForPermission
                         NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetUserNamePasswordForDomain(objParent.Text, strname, strtempname2)
                         objDomUserName(_domainCount - 1) = strname
                         objDomPass(_domainCount - 1) = strtempname2
-                    ElseIf (NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = EnumerationMode.DataDomainForDCACL) Then
+                    ElseIf (NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration) Then
                         Select Case _reportSelection.ReportKey
                             Case "Report1", "Report4"
                                 _domainCount = _domainCount + 1
@@ -280,12 +280,12 @@ Partial Public Class frmDACWizardForPermission
 
 
             'For group option, username, password , computername in user list
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = EnumerationMode.ProfessionalData Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                 ' ADTableZap is skipped when a list holds only its empty starter slot.
                 If (_domainCount > 0) Then ADTableZap(objDomains)
                 If (_serverCount > 0) Then ADTableZap(objServers)
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = EnumerationMode.DataDomainForDCACL Then
-                If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = EnumerationMode.DataDomainForDCACL) Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
+                If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration) Then
                     Select Case _reportSelection.ReportKey
                         Case "Report1", "Report4"
                             ADTableZap(objDomains)
@@ -326,7 +326,7 @@ Partial Public Class frmDACWizardForPermission
             _reportSelection.ServerUserNameList = objUsername
             _reportSelection.ServerPasswordList = objPassword
 
-            LockWindowUpdate(0)
+            mGlob.LockWindowUpdate(0)
             ' Code after Close still runs, so the report object is read and the cursor restored
             ' after the form closes.
             Me.Close()
@@ -343,7 +343,7 @@ Partial Public Class frmDACWizardForPermission
             _reportSelection.GroupsList = strGrouplist
             _reportSelection.IsDialogCancelled = False
 
-            LockWindowUpdate(0)
+            mGlob.LockWindowUpdate(0)
             Me.Close()
         End If
 

@@ -22,7 +22,6 @@ Partial Public Class frmDACWizardForPermission
     Private _pendingCount As Integer = 0
     Private _cancelRequested As Boolean = False
 
-    Public Property IsInputFromActionPane As Boolean
 
 #End Region
 

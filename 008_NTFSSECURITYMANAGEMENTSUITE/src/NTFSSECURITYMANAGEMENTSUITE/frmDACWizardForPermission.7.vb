@@ -28,7 +28,7 @@ Partial Public Class frmDACWizardForPermission
         End If
         If Len(strFilter) Then
             strFilter = "(" & Microsoft.VisualBasic.Left(strFilter, Len(strFilter) - 1) & ")"
-            If ADConnectionManager.BackEndDatabase = enumADCONNECTIONMANAGER.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 cn = CreateObject("ADODB.Connection")
                 If ReportHelpers.OpenConnection(cn, strDBName) Then
                     rs = CreateObject("ADODB.Recordset")
@@ -41,7 +41,7 @@ Partial Public Class frmDACWizardForPermission
                     End If
                     ReportHelpers.CloseConnection(cn)
                 End If
-            ElseIf ADConnectionManager.BackEndDatabase = enumADCONNECTIONMANAGER.SQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If ReportHelpers.OpenDBConnectionEx(cn, strDBName) Then
                     If mGlob.OpenRecordsetEx(cn, rs, "Select * from [" & ADConnectionManager.GetSQLTablesName & "EnumerationtblShares] where [ServerName] in " & strFilter) = True Then
                         Do While Not rs.eof
@@ -56,7 +56,7 @@ Partial Public Class frmDACWizardForPermission
         End If
         If FolderGrid.Rows.Count > 0 Then FolderGrid.Rows(0).Selected = True
     End Sub
-    Private Sub OnSelectSharesClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles _cmdSelectShares.Click
+    Private Sub OnSelectSharesClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles AddServer.Click
 
         On Error Resume Next
         ReportHelpers.IsInputAlreadyGiven = True
@@ -99,10 +99,10 @@ Partial Public Class frmDACWizardForPermission
             strServerList = New List(Of String)
             LoadHostsForReport(_reportSelection.ReportKey, strServerList)
             Cursor.Current = Cursors.WaitCursor
-            If HasMissingReportStatus(strServerList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = enumADCONNECTIONMANAGER.Access, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
+            If HasMissingReportStatus(strServerList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
                 CollectSharesForServers(strServerList)
             End If
-            FillShareGrid(FolderGrid, IIf(ADConnectionManager.BackEndDatabase = enumADCONNECTIONMANAGER.Access, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), _sharedFoldersCollection, strServerList)
+            FillShareGrid(FolderGrid, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), _sharedFoldersCollection, strServerList)
             UpdateShareButtonStates()
             cmdCancel.Enabled = ReportHelpers.IsAnySharedFolderSelectedInListviewBR(FolderGrid)
             Cursor.Current = Cursors.Default
@@ -116,10 +116,10 @@ Partial Public Class frmDACWizardForPermission
         LoadHostsForReport(_reportSelection.ReportKey, strServerList)
 
         Cursor.Current = Cursors.WaitCursor
-        If HasMissingReportStatus(strServerList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = enumADCONNECTIONMANAGER.Access, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
+        If HasMissingReportStatus(strServerList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
             CollectSharesForServers(strServerList)
         End If
-        FillShareGrid(FolderGrid, IIf(ADConnectionManager.BackEndDatabase = enumADCONNECTIONMANAGER.Access, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), _sharedFoldersCollection, strServerList)
+        FillShareGrid(FolderGrid, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), _sharedFoldersCollection, strServerList)
         UpdateShareButtonStates()
         cmdCancel.Enabled = ReportHelpers.IsAnySharedFolderSelectedInListviewBR(FolderGrid)
         Cursor.Current = Cursors.Default
@@ -135,13 +135,13 @@ Partial Public Class frmDACWizardForPermission
         Dim scn As SqlClient.SqlConnection
         Dim ds As DataSet
         Dim sda As SqlClient.SqlDataAdapter
-        If ADConnectionManager.BackEndDatabase = enumADCONNECTIONMANAGER.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilter) Then
                 strSQL = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
             Else
                 strSQL = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName) & " And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = enumADCONNECTIONMANAGER.SQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilter) Then
                 strSQL = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
             Else
@@ -150,7 +150,7 @@ Partial Public Class frmDACWizardForPermission
         End If
         cn = Nothing : rs = Nothing : scn = Nothing
         objgrdview.DataSource = Nothing
-        If ADConnectionManager.BackEndDatabase = enumADCONNECTIONMANAGER.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If ReportHelpers.OpenOLEDBConnection(cn, strDBName) Then
                 rs = New OleDb.OleDbDataAdapter(strSQL, cn)
                 ds = New DataSet()
@@ -158,7 +158,7 @@ Partial Public Class frmDACWizardForPermission
                 objgrdview.DataSource = ds.Tables("ResultTable")
             End If
             ReportHelpers.CloseOLEDBConnection(cn)
-        ElseIf ADConnectionManager.BackEndDatabase = enumADCONNECTIONMANAGER.SQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.OpenSQLConnection(scn, "") Then
                 sda = New SqlClient.SqlDataAdapter(strSQL, scn)
                 ds = New DataSet()
@@ -189,7 +189,7 @@ Partial Public Class frmDACWizardForPermission
         End If
         UpdateCancelEnabled(sender, e)
         UpdateCancelState(sender, e)
-        If ADConnectionManager.EnumerationMode = enumADConnectionMode.Database And RadioOptionTwo.Checked = True Then
+        If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration And RadioOptionTwo.Checked = True Then
             ToolBarSave.Enabled = True
         Else
             ToolBarSave.Enabled = False
@@ -255,7 +255,7 @@ Partial Public Class frmDACWizardForPermission
             If HostList.Count > 0 Then
                 For Each strHostName In HostList
                     If Not (String.IsNullOrEmpty(strHostName)) Then
-                        If ADConnectionManager.BackEndDatabase = enumADCONNECTIONMANAGER.Access Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             strTag = ""
                         Else
                             strTag = "BR"
@@ -302,9 +302,9 @@ Partial Public Class frmDACWizardForPermission
                 strAllServerList(intAllServers) = strEnumServerName
                 intAllServers += 1
             Next
-            If ADConnectionManager.BackEndDatabase = enumADCONNECTIONMANAGER.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = enumADCONNECTIONMANAGER.SQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
         End If

@@ -145,7 +145,7 @@ Partial Public Class frmDACWizardForPermission
         cmdCancel.Enabled = UserGrid.Rows.Count > 0
     End Sub
 
-    Private Sub ShowAccountNameTip(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles picHlpcmdAddAccntToList.Click
+    Private Sub ShowAccountNameTip(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _cmdApplyPermissions.Click
         Call ShowToolTip("Enter user or group account names for which you" & vbCrLf _
          & "would like to view permissions on files/folders. " & vbCrLf _
         & vbCrLf _
@@ -187,7 +187,7 @@ Partial Public Class frmDACWizardForPermission
         ToolTipHints.RemoveAll()
     End Sub
 
-    Private Sub CreateProfileClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCreateProfile.Click
+    Private Sub CreateProfileClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _cmdSkip.Click
         Try
 
             ReportHelpers.CreateAccountProfile(CmbAccountType)
@@ -624,7 +624,7 @@ ErrorHandler:
 
     End Sub
 
-    Private Sub LoadDomainAccountsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAddServerNameNtfs.Click
+    Private Sub LoadDomainAccountsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _cmdRefresh.Click
 
         Dim resultDialog As New DialogResult 'container to store the result of the dialogbox
 

@@ -8,8 +8,6 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
 Partial Public Class frmDACWizardForPermission
     Inherits System.Windows.Forms.Form
 
-    Public Property SelectedDC As Dictionary(Of String, String)
-    Public Property SelectedWk As Dictionary(Of String, String)
 
 #Region " Status bar "
 

@@ -52,7 +52,6 @@ Partial Class frmDACWizardForPermission
     Friend WithEvents Label7 As System.Windows.Forms.Label
     Friend WithEvents cboSavedUserProfiiles As System.Windows.Forms.ComboBox
     Friend WithEvents Label8 As System.Windows.Forms.Label
-    Friend WithEvents cmdReset As System.Windows.Forms.Button
     Friend WithEvents Button1 As System.Windows.Forms.Button
     Friend WithEvents info As System.Windows.Forms.ToolTip
     Friend WithEvents cboSavedShareProfiles As System.Windows.Forms.ComboBox

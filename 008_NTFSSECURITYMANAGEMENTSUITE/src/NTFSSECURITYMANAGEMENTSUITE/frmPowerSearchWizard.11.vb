@@ -142,18 +142,18 @@ Partial Public Class frmPowerSearchWizard
         Dim objRecordset As Object = Nothing
         ret = False
         Dim blnIsRecordSetOpen As Boolean = False
-        If (ADConnectionManager.BackEndDatabase = ConnectionMode.MSAccess) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             ' The task's earlier accounts are deleted first, so saving again replaces the list
             ' instead of adding to it.
             DeleteTableRows("tblAccountsList", strDBName, "[TaskName] = " & Quotes(strTaskName))
             objConnection = CreateObject("ADODB.Connection")
-            ret = OpenConnection(objConnection, strDBName)
+            ret = NtfsSecurityReports.ReportHelpers.OpenConnection(objConnection, strDBName)
         Else
-            ZapSQLTable("[" + ADConnectionManager.GetSQLTablesName() + "PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & Quotes(strTaskName))
-            ret = OpenDBConnectionEx(objConnection, strDBName)
+            NtfsSecurityReports.ReportHelpers.ZapSQLTable("[" + ADConnectionManager.GetSQLTablesName() + "PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & Quotes(strTaskName))
+            ret = NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(objConnection, strDBName)
         End If
         If (ret = True) Then
-            If (ADConnectionManager.BackEndDatabase = ConnectionMode.MSAccess) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 objRecordset = CreateObject("ADODB.Recordset")
                 ' The "where 1=2" query returns no rows. It only opens an updatable recordset with
                 ' the table's columns so AddNew can append.
@@ -184,29 +184,29 @@ Partial Public Class frmPowerSearchWizard
                     objRecordset("ReportID").Value = strReportID
                     objRecordset.Update()
                 Next
-                If (ADConnectionManager.BackEndDatabase = ConnectionMode.MSAccess) Then
-                    CloseRecordset(objRecordset, True)
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
+                    NtfsSecurityReports.ReportHelpers.CloseRecordset(objRecordset, True)
                 Else
-                    CloseRecordsetEx(objRecordset)
+                    NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(objRecordset)
                 End If
             End If
-            If (ADConnectionManager.BackEndDatabase = ConnectionMode.MSAccess) Then
-                CloseConnection(objConnection)
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
+                NtfsSecurityReports.ReportHelpers.CloseConnection(objConnection)
             Else
-                CloseDBConnectionEx(objConnection)
+                NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(objConnection)
             End If
         End If
         ' These close calls run on every path, including when the connection never opened, so the
         ' helpers may get objects that were already closed above or are still Nothing.
-        If (ADConnectionManager.BackEndDatabase = ConnectionMode.MSAccess) Then
-            CloseRecordset(objRecordset, True)
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
+            NtfsSecurityReports.ReportHelpers.CloseRecordset(objRecordset, True)
         Else
-            CloseRecordsetEx(objRecordset)
+            NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(objRecordset)
         End If
-        If (ADConnectionManager.BackEndDatabase = ConnectionMode.MSAccess) Then
-            CloseConnection(objConnection)
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
+            NtfsSecurityReports.ReportHelpers.CloseConnection(objConnection)
         Else
-            CloseDBConnectionEx(objConnection)
+            NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(objConnection)
         End If
     End Sub
     ''' <summary>
@@ -221,8 +221,8 @@ Partial Public Class frmPowerSearchWizard
         Dim objRecordset As Object = Nothing
         Dim strServerName As String = String.Empty
         Try
-            ZapSQLTable("[" + ADConnectionManager.GetSQLTablesName() + "PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & Quotes(strTaskName))
-            If (OpenDBConnectionEx(objConnection, strDBName)) Then
+            NtfsSecurityReports.ReportHelpers.ZapSQLTable("[" + ADConnectionManager.GetSQLTablesName() + "PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & Quotes(strTaskName))
+            If (NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(objConnection, strDBName)) Then
                 If (mGlob.OpenRecordsetEx(objConnection, objRecordset, "Select * from [" + ADConnectionManager.GetSQLTablesName() + "PowerSearchtblAccountsList] where 1=2")) Then
                     For rows = 0 To objListView.Rows.Count - 1 Step 1
                         If (objListView.Rows(rows).Cells(0).Value = "Click here to add user or group accounts") Then Continue For
@@ -240,15 +240,15 @@ Partial Public Class frmPowerSearchWizard
 
                         objRecordset.Update()
                     Next
-                    CloseRecordsetEx(objRecordset)
+                    NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(objRecordset)
                 End If
-                CloseDBConnectionEx(objConnection)
+                NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(objConnection)
             End If
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmPowerSearchWizard", "SaveAccountsListSQLSearch")
-            CloseRecordsetEx(objRecordset)
-            CloseDBConnectionEx(objConnection)
+            NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(objRecordset)
+            NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(objConnection)
         Finally
             objRecordset = Nothing
         End Try
@@ -269,8 +269,8 @@ Partial Public Class frmPowerSearchWizard
         Dim objConnection As Object = Nothing
         Dim objRecordset As Object = Nothing
 
-        ZapSQLTable("[" + ADConnectionManager.GetSQLTablesName() + "PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & Quotes(strTaskName))
-        If (OpenDBConnectionEx(objConnection, strDBName)) Then
+        NtfsSecurityReports.ReportHelpers.ZapSQLTable("[" + ADConnectionManager.GetSQLTablesName() + "PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & Quotes(strTaskName))
+        If (NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(objConnection, strDBName)) Then
             If (mGlob.OpenRecordsetEx(objConnection, objRecordset, "Select * from [" + ADConnectionManager.GetSQLTablesName() + "PowerSearchtblAccountsList] where 1=2")) Then
                 Dim strServerName As String
                 For rows = 0 To objListView.Rows.Count - 1 Step 1
@@ -295,9 +295,9 @@ Partial Public Class frmPowerSearchWizard
 
                     objRecordset.Update()
                 Next
-                CloseRecordsetEx(objRecordset)
+                NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(objRecordset)
             End If
-            CloseDBConnectionEx(objConnection)
+            NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(objConnection)
         End If
         objRecordset = Nothing
     End Sub
@@ -315,24 +315,24 @@ Partial Public Class frmPowerSearchWizard
         Dim blnIsRecordSetOpen As Boolean = False
         Try
 
-            If ADConnectionManager.BackEndDatabase = ConnectionMode.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConnection = CreateObject("ADODB.Connection")
-                blnRetVal = OpenConnection(objConnection, GObj_DataHandler.DbName("Power Search"))
-            ElseIf ADConnectionManager.BackEndDatabase = ConnectionMode.MSSQL Then
-                blnRetVal = OpenDBConnectionEx(objConnection, GObj_DataHandler.SingleSQLDbName("Power Search"))
+                blnRetVal = NtfsSecurityReports.ReportHelpers.OpenConnection(objConnection, GObj_DataHandler.DbName("Power Search"))
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+                blnRetVal = NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(objConnection, GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If blnRetVal = True Then
 
                 Dim strReportName As String = strTaskName
                 Dim strTemp As String
-                If ADConnectionManager.BackEndDatabase = ConnectionMode.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Only rows for this task and this object type are removed, so other object
                     ' types saved for the same task are kept. The option 128S is ADO's
                     ' adExecuteNoRecords, because the delete returns no rows.
                     objConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strObjectName), , 128S)
                     objRecordset = CreateObject("ADODB.Recordset")
                     blnIsRecordSetOpen = NtfsSecurityReports.ReportHelpers.OpenRecordSet(objRecordset, "Select * from tblHostsListForObjectEnum where 1=2", objConnection, NtfsSecurityReports.ReportHelpers.CursorTypes.adOpenForwardOnly, NtfsSecurityReports.ReportHelpers.LockTypes.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = ConnectionMode.MSSQL Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     objConnection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strObjectName), , 128S)
                     blnIsRecordSetOpen = mGlob.OpenRecordsetEx(objConnection, objRecordset, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblHostsListForObjectEnum] where 1=2")
                 End If
@@ -351,16 +351,16 @@ Partial Public Class frmPowerSearchWizard
                         objRecordset("ProfileName") = strProfileName
                         objRecordset.Update()
                     Next
-                    If ADConnectionManager.BackEndDatabase = ConnectionMode.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         NtfsSecurityReports.ReportHelpers.CloseRecordset(objRecordset, True)
                     Else
                         NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(objRecordset)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = ConnectionMode.MSAccess Then
-                    CloseConnection(objConnection)
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    NtfsSecurityReports.ReportHelpers.CloseConnection(objConnection)
                 Else
-                    CloseDBConnectionEx(objConnection)
+                    NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(objConnection)
                 End If
             End If
         Catch ex As Exception

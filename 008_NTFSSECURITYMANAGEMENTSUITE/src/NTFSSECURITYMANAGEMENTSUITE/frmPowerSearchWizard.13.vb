@@ -50,7 +50,7 @@ Partial Public Class frmPowerSearchWizard
                         ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both
                         ' called whatever BackEndDatabase holds. Only the chosen result is passed
                         ' on.
-                        Call BuildObjectTypeFilter(strDCQuery, GridSearchResults, strServerName, IIf(BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), IsUser, IsLocalGroup, isGlobalGroup)
+                        Call BuildObjectTypeFilter(strDCQuery, GridSearchResults, strServerName, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), IsUser, IsLocalGroup, isGlobalGroup)
                     End If
                 ElseIf dctValue = 1 Then
                     strTaskName = String.Empty
@@ -60,7 +60,7 @@ Partial Public Class frmPowerSearchWizard
                     If strTaskName <> "--Select a Profile--" Then
                         Call GetComputerListView(strTaskName, lstHashListSelectedItems)
                         Dim lstAddedUsersList As New List(Of String)
-                        Call FindServersWithoutStatus(lstHashListSelectedItems, "Reports-Enumeration-UserGroups", IIf(BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), lstAddedUsersList, GObj_DataHandler.GetTableResName("Enumerator"))
+                        Call FindServersWithoutStatus(lstHashListSelectedItems, "Reports-Enumeration-UserGroups", IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), lstAddedUsersList, GObj_DataHandler.GetTableResName("Enumerator"))
                         ' PrepareServerShares runs only when the list holds entries after
                         ' FindServersWithoutStatus has been given it.
                         If lstAddedUsersList.Count > 0 Then
@@ -69,12 +69,12 @@ Partial Public Class frmPowerSearchWizard
                     End If
                 End If
                 If dctValue = 0 Then
-                    BuildObjectTypeFilter(strDCQuery, GridSearchResults, strServerName, IIf(BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), IsUser, IsLocalGroup, isGlobalGroup)
+                    BuildObjectTypeFilter(strDCQuery, GridSearchResults, strServerName, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), IsUser, IsLocalGroup, isGlobalGroup)
                 ElseIf dctValue = 1 Then
                     ' lstHashListSelectedItems is filled only by GetComputerListView above, so for
                     ' the placeholder profile it is passed in empty. It is declared outside the
                     ' loop, so its entries carry over between keys.
-                    Call BuildAccountTypeFilter(GridSearchResults, lstHashListSelectedItems, IIf(BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), IsUser, IsLocalGroup, isGlobalGroup)
+                    Call BuildAccountTypeFilter(GridSearchResults, lstHashListSelectedItems, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), IsUser, IsLocalGroup, isGlobalGroup)
                 End If
             Next
 
@@ -105,9 +105,9 @@ Partial Public Class frmPowerSearchWizard
             arrColumnValue(strIndex) = strTemp
             ' BackEndDatabase 0 checks the local database and 1 checks the SQL tables. Any other
             ' value leaves both unchecked.
-            If BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = 0 Then
                 Call GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                 Call GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
         Catch ex As Exception
@@ -374,17 +374,17 @@ Partial Public Class frmPowerSearchWizard
         blnOpen = False
         Dim blnOpenTask As Boolean = False
 
-        If BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = 0 Then
             lconn = CreateObject("ADODB.Connection")
-            blnOpen = OpenConnection(lconn, strDB)
-        ElseIf BackEndDatabase = 1 Then
-            blnOpen = OpenDBConnectionEx(lconn, strDB)
+            blnOpen = ReportHelpers.OpenConnection(lconn, strDB)
+        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            blnOpen = ReportHelpers.OpenDBConnectionEx(lconn, strDB)
         End If
         If blnOpen Then
-            If BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = 0 Then
                 lrs = CreateObject("ADODB.Recordset")
-                blnOpenTask = OpenRecordSet(lrs, "Select * from [tblAccountsList] where [TaskName] = " & Quotes(ReportName), lconn, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
-            ElseIf BackEndDatabase = 1 Then
+                blnOpenTask = ReportHelpers.OpenRecordSet(lrs, "Select * from [tblAccountsList] where [TaskName] = " & Quotes(ReportName), lconn, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
+            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                 blnOpenTask = OpenRecordsetEx(lconn, lrs, "Select * from [" & GetSQLTablesName() & "PowerSearchtblAccountsList] where [TaskName] = " & Quotes(ReportName))
             End If
             If blnOpenTask Then
@@ -400,16 +400,16 @@ Partial Public Class frmPowerSearchWizard
                 Loop
                 ' The recordset is closed only when it was opened, and the connection only when it
                 ' was opened.
-                If BackEndDatabase = 0 Then
-                    Call CloseRecordset(lrs)
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    Call ReportHelpers.CloseRecordset(lrs)
                 Else
-                    Call CloseRecordsetEx(lrs)
+                    Call ReportHelpers.CloseRecordsetEx(lrs)
                 End If
             End If
-            If BackEndDatabase = 0 Then
-                Call CloseConnection(lconn)
+            If ADConnectionManager.BackEndDatabase = 0 Then
+                Call ReportHelpers.CloseConnection(lconn)
             Else
-                Call CloseDBConnectionEx(lconn)
+                Call ReportHelpers.CloseDBConnectionEx(lconn)
             End If
         End If
         If dgrList.Rows.Count <= 0 Then

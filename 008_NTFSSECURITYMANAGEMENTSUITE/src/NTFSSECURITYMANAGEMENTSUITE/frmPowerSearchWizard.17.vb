@@ -166,7 +166,7 @@ Partial Public Class frmPowerSearchWizard
         End Try
     End Sub
 
-    Private Sub LoadLocalAccountsClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles low.Click
+    Private Sub LoadLocalAccountsClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles BackButton.Click
         Try
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmPowerSearchWizard", "cmdLoadLocalAccounts_Click")
@@ -191,7 +191,7 @@ Partial Public Class frmPowerSearchWizard
 
         If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             conConnection = CreateObject("ADODB.Connection")
-            If (OpenConnection(conConnection, strDBName) = True) Then
+            If (ReportHelpers.OpenConnection(conConnection, strDBName) = True) Then
                 ' The server name is prefixed with two backslashes before matching, so "SRV01"
                 ' only finds rows stored as "\\SRV01".
                 rstRecordset = OpenServerNameRecordset(conConnection, strGetSQL, "\\" & ServerName)
@@ -218,9 +218,9 @@ Partial Public Class frmPowerSearchWizard
             End If
             ' On the Access path the connection is closed whether or not it opened; on the SQL
             ' path it is closed only after a successful open.
-            Call CloseConnection(conConnection)
+            Call ReportHelpers.CloseConnection(conConnection)
         ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
-            If (OpenDBConnectionEx(conConnection, strDBName) = True) Then
+            If (ReportHelpers.OpenDBConnectionEx(conConnection, strDBName) = True) Then
                 rstRecordset = OpenServerNameRecordset(conConnection, strGetSQL, "\\" & ServerName)
                 If (rstRecordset IsNot Nothing) Then
                     Do While rstRecordset.EOF = False
@@ -234,7 +234,7 @@ Partial Public Class frmPowerSearchWizard
                         rstRecordset.MoveNext()
                     Loop
                 End If
-                Call CloseDBConnectionEx(conConnection)
+                Call ReportHelpers.CloseDBConnectionEx(conConnection)
             End If
         End If
     End Sub
@@ -256,7 +256,7 @@ Partial Public Class frmPowerSearchWizard
 
         If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             conConnection = CreateObject("ADODB.Connection")
-            If (OpenConnection(conConnection, strDBName) = True) Then
+            If (ReportHelpers.OpenConnection(conConnection, strDBName) = True) Then
                 rstRecordset = OpenServerNameRecordset(conConnection, strGetSQL, "\\" & strServerName)
                 If (rstRecordset IsNot Nothing) Then
                     Do While rstRecordset.EOF = False
@@ -271,9 +271,9 @@ Partial Public Class frmPowerSearchWizard
                     Loop
                 End If
             End If
-            Call CloseConnection(conConnection)
+            Call ReportHelpers.CloseConnection(conConnection)
         ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
-            If (OpenDBConnectionEx(conConnection, strDBName) = True) Then
+            If (ReportHelpers.OpenDBConnectionEx(conConnection, strDBName) = True) Then
                 rstRecordset = OpenServerNameRecordset(conConnection, strGetSQL, "\\" & strServerName)
                 If (rstRecordset IsNot Nothing) Then
                     Do While rstRecordset.EOF = False
@@ -287,7 +287,7 @@ Partial Public Class frmPowerSearchWizard
                         rstRecordset.MoveNext()
                     Loop
                 End If
-                Call CloseDBConnectionEx(conConnection)
+                Call ReportHelpers.CloseDBConnectionEx(conConnection)
             End If
         End If
     End Sub
@@ -382,7 +382,7 @@ Partial Public Class frmPowerSearchWizard
         End Try
     End Sub
 
-    Private Sub RemoveAccountsClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles lox.Click
+    Private Sub RemoveAccountsClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles FinishButton.Click
         Dim dgwSelectedAccounts As DataGridViewRow
         Try
             If (GridSearchResults.Rows.Count > 0) Then
@@ -405,7 +405,7 @@ Partial Public Class frmPowerSearchWizard
         End Try
     End Sub
 
-    Private Sub AddAccountClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles lou.Click
+    Private Sub AddAccountClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles NextButton.Click
         Dim blnValidAccountName As Boolean
         Dim strTextBoxAccountName As String = String.Empty
 

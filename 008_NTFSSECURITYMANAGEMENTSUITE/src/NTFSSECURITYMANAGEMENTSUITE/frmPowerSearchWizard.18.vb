@@ -7,7 +7,7 @@ Partial Public Class frmPowerSearchWizard
 
 #Region "Collect Shares"
 
-    Private Sub ShowAccountHelpTip(ByVal e As Object, ByVal m As EventArgs) Handles AccountHelpButton.Click
+    Private Sub ShowAccountHelpTip(ByVal e As Object, ByVal m As EventArgs) Handles BrowseButton.Click
         ShowAccountToolTip("Enter user or group account names for which you" & vbCrLf & "would like to view permissions on files/folders. " & vbCrLf & vbCrLf & "Example. " & vbCrLf & "For Builtin account, BUILTIN\Administrators" & vbCrLf & "For domain account, <Domain Name>\<Account Name>" & vbCrLf & "For WellKnown SID, <Account Name>" & vbCrLf & "For Local account, <Server Name>\<Account Name>", AccountTextBox, "Specify User/Group Accounts", ToolTipIcon.Info)
     End Sub
 
@@ -15,7 +15,7 @@ Partial Public Class frmPowerSearchWizard
     ''' Shows the account picker and, on OK, collects the checked entries from whichever tab was
     ''' active.
     ''' </summary>
-    Private Sub OnBrowseAccountsClick(ByVal e As Object, ByVal m As EventArgs) Handles BrowseAccountsButton.Click
+    Private Sub OnBrowseAccountsClick(ByVal e As Object, ByVal m As EventArgs) Handles ResetButton.Click
         Dim dgrResult As DialogResult
         Dim frmAccLoadDlg As New frmAccLoadDlg
         dgrResult = DialogResult.Cancel

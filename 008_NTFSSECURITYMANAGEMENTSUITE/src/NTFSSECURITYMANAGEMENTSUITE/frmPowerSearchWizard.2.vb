@@ -51,6 +51,9 @@ Partial Public Class frmPowerSearchWizard
 
     Private WithEvents mobjProcessingDialog As NtfsSecurityReports.ProgressDialogController
 
+    ''' <summary>
+    ''' "DACL", "SACL" and "ACL" pick the step texts and step checks. Any other value gets neither.
+    ''' </summary>
     Public Property ACEOption() As String
         Get
             Return _selectedDomain
@@ -168,6 +171,9 @@ Partial Public Class frmPowerSearchWizard
         End Set
     End Property
 
+    ''' <summary>
+    ''' This switches the step 4 name check between "required" and "must be new".
+    ''' </summary>
     Public Property IsSearchLoaded() As Boolean
         Get
             Return _hasServers

@@ -72,7 +72,7 @@ Partial Public Class frmPowerSearchWizard
             End If
         End Try
     End Sub
-    Private Sub ShowUserProfileTip(sender As Object, e As EventArgs) Handles LoadProfileLink.Click
+    Private Sub ShowUserProfileTip(sender As Object, e As EventArgs) Handles RemoveButton.Click
         ReportHelpers.ShowTipForUserProfile(TipToolTip, AccountComboBox, AccountComboBox)
     End Sub
     ''' <summary>
@@ -94,7 +94,7 @@ Partial Public Class frmPowerSearchWizard
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmPowerSearchWizard", "optDACL_CheckedChanged")
         End Try
     End Sub
-    Private Sub ShowSavedProfileTip(sender As Object, e As EventArgs) Handles ApplyProfileLink.Click
+    Private Sub ShowSavedProfileTip(sender As Object, e As EventArgs) Handles ScanButton.Click
         ReportHelpers.ShowTipForUserProfile(TipToolTip, ScopeComboBox, ScopeComboBox)
     End Sub
     ''' <summary>
@@ -267,7 +267,7 @@ Partial Public Class frmPowerSearchWizard
 
     End Sub
 
-    Private Sub OpenSearchPatternDialog(sender As Object, e As EventArgs) Handles SearchPatternButton.Click
+    Private Sub OpenSearchPatternDialog(sender As Object, e As EventArgs) Handles ExportButton.Click
         Try
             Dim FolderSearchPattern As frmFolderSearchPattern
             FolderSearchPattern = Nothing
@@ -340,7 +340,7 @@ Partial Public Class frmPowerSearchWizard
             rsSavePowerSearchFolderSearchoption = Nothing
             IsConnectionOpen = False
             IsWbkQueryOpen = False
-            If ADConnectionManager.BackEndDatabase = mVariables.DBType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call ReportHelpers.DeleteTableRows("tblPowerSearchFolderSearchoption", StartupModule.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
                 CnSavePowerSearchFolderSearchoption = CreateObject("ADODB.Connection")
                 IsConnectionOpen = ReportHelpers.OpenConnection(CnSavePowerSearchFolderSearchoption, StartupModule.GObj_DataHandler.DbName("Power Search"))
@@ -350,7 +350,7 @@ Partial Public Class frmPowerSearchWizard
             End If
 
             If IsConnectionOpen Then
-                If ADConnectionManager.BackEndDatabase = mVariables.DBType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsSavePowerSearchFolderSearchoption = CreateObject("ADODB.Recordset")
                     ' "where 1=2" opens the table with no rows, giving a recordset to add to
                     ' without reading existing data.
@@ -381,13 +381,13 @@ Partial Public Class frmPowerSearchWizard
                     Next
                     ' The recordset is closed before its connection, using the close helper that
                     ' matches the database type.
-                    If ADConnectionManager.BackEndDatabase = mVariables.DBType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Call ReportHelpers.CloseRecordset(rsSavePowerSearchFolderSearchoption, True)
                     Else
                         Call ReportHelpers.CloseRecordsetEx(rsSavePowerSearchFolderSearchoption)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = mVariables.DBType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseConnection(CnSavePowerSearchFolderSearchoption)
                 Else
                     ReportHelpers.CloseDBConnectionEx(CnSavePowerSearchFolderSearchoption)
@@ -415,7 +415,7 @@ Partial Public Class frmPowerSearchWizard
             rsSavePowerSearchFolderSearchoption = Nothing
             IsConnectionOpen = False
             IsWbkQueryOpen = False
-            If ADConnectionManager.BackEndDatabase = mVariables.DBType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CnSavePowerSearchFolderSearchoption = CreateObject("ADODB.Connection")
                 IsConnectionOpen = ReportHelpers.OpenConnection(CnSavePowerSearchFolderSearchoption, StartupModule.GObj_DataHandler.DbName("Power Search"))
             Else
@@ -423,7 +423,7 @@ Partial Public Class frmPowerSearchWizard
             End If
 
             If IsConnectionOpen Then
-                If ADConnectionManager.BackEndDatabase = mVariables.DBType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsSavePowerSearchFolderSearchoption = CreateObject("ADODB.Recordset")
                     IsWbkQueryOpen = ReportHelpers.OpenRecordSet(rsSavePowerSearchFolderSearchoption, "Select * from [tblPowerSearchFolderSearchoption] where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName), CnSavePowerSearchFolderSearchoption, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 Else
@@ -455,13 +455,13 @@ Partial Public Class frmPowerSearchWizard
                             rsSavePowerSearchFolderSearchoption.Movenext()
                         Loop
                     End If
-                    If ADConnectionManager.BackEndDatabase = mVariables.DBType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Call ReportHelpers.CloseRecordset(rsSavePowerSearchFolderSearchoption, True)
                     Else
                         Call ReportHelpers.CloseRecordsetEx(rsSavePowerSearchFolderSearchoption)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = mVariables.DBType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseConnection(CnSavePowerSearchFolderSearchoption)
                 Else
                     ReportHelpers.CloseDBConnectionEx(CnSavePowerSearchFolderSearchoption)

@@ -62,7 +62,7 @@ Partial Public Class frmPowerSearchWizard
 
     End Sub
 
-    Private Sub AddAccountToList(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdACLAdd.Click
+    Private Sub AddAccountToList(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonLoadProfile.Click
 
         Dim blnValid As Boolean
 
@@ -104,7 +104,7 @@ Partial Public Class frmPowerSearchWizard
 
     End Sub
 
-    Private Sub ShowAccountInputTip(sender As Object, e As System.EventArgs) Handles cmdACLSearchUsers.Click
+    Private Sub ShowAccountInputTip(sender As Object, e As System.EventArgs) Handles ButtonSaveProfile.Click
         Me.ShowAccountToolTip("Enter user or group account names for which you" & vbCrLf & "would like to view permissions on files/folders. " & vbCrLf & vbCrLf & "Example. " & vbCrLf & "For Builtin account, BUILTIN\Administrators" & vbCrLf & "For domain account, <Domain Name>\<Account Name>" & vbCrLf & "For WellKnown SID, <Account Name>" & vbCrLf & "For Local account, <Server Name>\<Account Name>", TextSearchFilter, "Specify User/Group Accounts", ToolTipIcon.Info)
 
     End Sub
@@ -161,7 +161,7 @@ Partial Public Class frmPowerSearchWizard
 
     End Sub
 
-    Private Sub ShowProfileTooltip(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdACLSavedUserProfiles.Click
+    Private Sub ShowProfileTooltip(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonBrowseFolder.Click
         ReportHelpers.ShowTipForUserProfile(TipToolTip, ComboAccountProfiles, ComboAccountProfiles)
 
     End Sub
@@ -351,7 +351,7 @@ Partial Public Class frmPowerSearchWizard
 
     End Sub
 
-    Private Sub EditCustomFields(ByVal sender As Object, ByVal e As EventArgs) Handles cmdCustomFields.Click
+    Private Sub EditCustomFields(ByVal sender As Object, ByVal e As EventArgs) Handles ButtonNextStep.Click
         Dim frm As FieldSelectionForm = Nothing : frm = New FieldSelectionForm
         ' For a loaded search, the column list is reset from the stored report key before the
         ' dialog opens. _reportSelection must be set by then.
@@ -434,7 +434,7 @@ Partial Public Class frmPowerSearchWizard
     ''' Clicking the picture toggles the checkbox, so the picture works like the checkbox's own
     ''' label.
     ''' </summary>
-    Private Sub ToggleCheckBoxOnClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles pctACLInher.MouseClick
+    Private Sub ToggleCheckBoxOnClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles RtbSearchCriteria.MouseClick
         If CheckIncludeInherited.Checked = True Then
             CheckIncludeInherited.Checked = False
 
@@ -448,7 +448,7 @@ Partial Public Class frmPowerSearchWizard
     ''' <summary>
     ''' Same toggle as above, for ShowInheritedCheckBox.
     ''' </summary>
-    Private Sub ToggleAltCheckBoxOnClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles pctPermType.MouseClick
+    Private Sub ToggleAltCheckBoxOnClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles RtbSearchDetails.MouseClick
         If ShowInheritedCheckBox.Checked Then
             ShowInheritedCheckBox.Checked = False
 

@@ -251,7 +251,7 @@ Partial Public Class frmPowerSearchWizard
         End Try
     End Sub
 
-    Private Sub HandleEnterKeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextAccountName.KeyDown
+    Private Sub HandleEnterKeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextSearchFilter.KeyDown
         ' Pressing Enter in the account box acts like the add action, with ButtonLoadProfile
         ' passed as the sender.
         If e.KeyValue = Keys.Enter Then

@@ -5,14 +5,6 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
 Partial Public Class frmPowerSearchWizard
     Inherits Form
 
-    ''' <summary>
-    ''' "DACL", "SACL" and "ACL" pick the step texts and step checks. Any other value gets neither.
-    ''' </summary>
-    Public Property ACEOption As String
-    ''' <summary>
-    ''' This switches the step 4 name check between "required" and "must be new".
-    ''' </summary>
-    Public Property IsSearchLoaded As Boolean
 
 
     ''' <summary>

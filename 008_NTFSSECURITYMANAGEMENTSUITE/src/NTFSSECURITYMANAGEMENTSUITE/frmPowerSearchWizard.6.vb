@@ -436,19 +436,19 @@ ErrorHandler:
         ' Access opens a separate database for "Power Search". SQL Server uses a single database
         ' whose tables carry a prefix from GetTableResName. With any other backend, nothing is
         ' loaded.
-        If ADConnectionManager.BackEndDatabase = DBType.ACCESS_JB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConnection = CreateObject("ADODB.Connection")
-            bConnection = OpenConnection(objConnection, StartupModule.GObj_DataHandler.DbName("Power Search"))
-        ElseIf ADConnectionManager.BackEndDatabase = DBType.SQLSERVER_JB Then
-            bConnection = OpenDBConnectionEx(objConnection, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
+            bConnection = ReportHelpers.OpenConnection(objConnection, StartupModule.GObj_DataHandler.DbName("Power Search"))
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+            bConnection = ReportHelpers.OpenDBConnectionEx(objConnection, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
             strSQLServerTableName = StartupModule.GObj_DataHandler.GetTableResName("Power Search")
         End If
 
         If bConnection Then
-            If ADConnectionManager.BackEndDatabase = DBType.ACCESS_JB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objRecordSet = CreateObject("ADODB.Recordset")
-                blnIsCreated = OpenRecordSet(objRecordSet, "Select * from tblHostsListForObjectEnum" & " where [TaskName] = " & Quotes(strTaskName), objConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = DBType.SQLSERVER_JB Then
+                blnIsCreated = ReportHelpers.OpenRecordSet(objRecordSet, "Select * from tblHostsListForObjectEnum" & " where [TaskName] = " & Quotes(strTaskName), objConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnIsCreated = mGlob.OpenRecordsetEx(objConnection, objRecordSet, "Select * from [" & ADConnectionManager.GetSQLTablesName & strSQLServerTableName & "tblHostsListForObjectEnum]" & " where [TaskName] = " & Quotes(strTaskName))
             End If
 
@@ -466,17 +466,17 @@ ErrorHandler:
 
                 ' The recordset and connection must be closed with the routines that match the
                 ' backend that opened them.
-                If ADConnectionManager.BackEndDatabase = DBType.ACCESS_JB Then
-                    CloseRecordset(objRecordSet, True)
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    ReportHelpers.CloseRecordset(objRecordSet, True)
                 Else
-                    CloseRecordsetEx(objRecordSet)
+                    ReportHelpers.CloseRecordsetEx(objRecordSet)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = DBType.ACCESS_JB Then
-                CloseConnection(objConnection)
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                ReportHelpers.CloseConnection(objConnection)
             Else
-                CloseDBConnectionEx(objConnection)
+                ReportHelpers.CloseDBConnectionEx(objConnection)
             End If
         End If
     End Sub
@@ -492,7 +492,7 @@ ErrorHandler:
         Dim strReportName As String = Mid(strTaskName, InStr(strTaskName, "-") + 1)
 
         If blObjectTypeHostList.Count > 0 Then
-            If ADConnectionManager.BackEndDatabase = DBType.ACCESS_JB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' The Access database uses unprefixed table names, so the SQL Server prefix is
                 ' cleared.
                 strSQLServerTableName = String.Empty
@@ -510,7 +510,7 @@ ErrorHandler:
                 strSQL = "Select * from [" & ADConnectionManager.GetSQLTablesName & strSQLServerTableName & "tblStatus]where [Src] = " & Quotes("\\" & strHostName) & "  And [ReportName] = " & Quotes(strReportName)
                 ' The first host with no status row makes the result True. An empty host list
                 ' gives False.
-                If Not HasData(strSQL, strDatabaseName) Then
+                If Not ReportHelpers.HasData(strSQL, strDatabaseName) Then
                     blnPending = True
                     Exit For
                 End If

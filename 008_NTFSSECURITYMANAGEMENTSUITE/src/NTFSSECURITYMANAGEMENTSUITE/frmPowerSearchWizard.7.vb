@@ -13,10 +13,6 @@ Partial Public Class frmPowerSearchWizard
 
 #Region " Private Variables "
 
-    Public Property SearchReportName As String
-    Public Property IsSearchLoaded As Boolean
-    Public Property TempReportName As String
-    Public Property IsInputFromProgram As Object
 
 #End Region
 
@@ -43,7 +39,7 @@ Partial Public Class frmPowerSearchWizard
         End If
         If Len(strServNameList) <> 0 Then
             strServNameList = "(" & Microsoft.VisualBasic.Left(strServNameList, Len(strServNameList) - 1) & ")"
-            If ADConnectionManager.BackEndDatabase = emBackEndDataBase.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 conLocalDB = CreateObject("ADODB.Connection")
                 If ReportHelpers.OpenConnection(conLocalDB, strDBName) Then
                     rsLocalDB = CreateObject("ADODB.Recordset")
@@ -56,7 +52,7 @@ Partial Public Class frmPowerSearchWizard
                     End If
                     Call ReportHelpers.CloseConnection(conLocalDB)
                 End If
-            ElseIf ADConnectionManager.BackEndDatabase = emBackEndDataBase.SQLDB Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 If ReportHelpers.OpenDBConnectionEx(conLocalDB, strDBName) Then
                     If mGlob.OpenRecordsetEx(conLocalDB, rsLocalDB, ("Select * from [" & ADConnectionManager.GetSQLTablesName & strImportedDBName & "tblShares] where [ServerName] in " & strServNameList)) Then
@@ -78,7 +74,7 @@ Partial Public Class frmPowerSearchWizard
     ''' <summary>
     ''' Add hosts list to hosts grid 
     ''' </summary>
-    Private Sub OnSelectEnterpriseClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles IvleU.Click
+    Private Sub OnSelectEnterpriseClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddServer.Click
         On Error Resume Next
         ReportHelpers.IsInputAlreadyGiven = True
         _searchInfo.IsPermissionsReport = True
@@ -189,7 +185,7 @@ Partial Public Class frmPowerSearchWizard
             Call LoadHostsForTask(_reportKey, List)
             Cursor.Current = Cursors.WaitCursor
             If HasPendingReportStatus(List, "Reports-Enumeration-Shares", _
-                                   IIf(ADConnectionManager.BackEndDatabase = emBackEndDataBase.AccessDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), _
+                                   IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), _
                                    StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) Then
                 LoadSharesFromPaths(List)
             End If
@@ -218,7 +214,7 @@ Partial Public Class frmPowerSearchWizard
             End If
             Cursor.Current = Cursors.WaitCursor
             If HasPendingReportStatus(List, "Reports-Enumeration-Shares", _
-                                   IIf(ADConnectionManager.BackEndDatabase = emBackEndDataBase.AccessDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), _
+                                   IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), _
                                    StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) Then
                 LoadSharesFromPaths(List)
             End If
@@ -243,14 +239,14 @@ Partial Public Class frmPowerSearchWizard
         Dim dsALL As DataSet
         Dim strQuery As String = String.Empty
         Dim strData() As String
-        If ADConnectionManager.BackEndDatabase = emBackEndDataBase.AccessDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilter) Then
                 strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]  = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(("\\" & ServerName))
             Else
                 strData = {"Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]  = ", NTFSSecurityManagementSuiteCommon.mGlob.Quotes(("\\" & ServerName)), " And [Account Type] in (", strFilter, ") order by [Account Name]"}
                 strQuery = String.Concat(strData)
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = emBackEndDataBase.SQLDB Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilter) Then
                 strData = {"Select [Account Name],[Account Type],[ServerName] from [", strDBName, "].dbo.[", ADConnectionManager.GetSQLTablesName, "EnumerationtblAllAccounts] where [ServerName] = ", NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)}
                 strQuery = String.Concat(strData)
@@ -265,7 +261,7 @@ Partial Public Class frmPowerSearchWizard
         rsACLACCESS = Nothing
         cnSql = Nothing
         objgrdview.DataSource = Nothing
-        If ADConnectionManager.BackEndDatabase = emBackEndDataBase.AccessDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If ReportHelpers.OpenOLEDBConnection(conOLEDB, strDBName) Then
                 rsOLEDB = New OleDbDataAdapter(strQuery, conOLEDB)
                 rsACLACCESS = New OleDbDataAdapter(dcQuery, conOLEDB)
@@ -277,7 +273,7 @@ Partial Public Class frmPowerSearchWizard
             End If
             ReportHelpers.CloseOLEDBConnection(conOLEDB)
         Else
-            If ADConnectionManager.BackEndDatabase = emBackEndDataBase.SQLDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If ReportHelpers.OpenSQLConnection(cnSql, "") Then
                     rsSql = New SqlDataAdapter(strQuery, cnSql)
                     rsSQLACL = New SqlDataAdapter(dcQuery, cnSql)
@@ -303,7 +299,7 @@ Partial Public Class frmPowerSearchWizard
         Dim Server As String
         Try
             blnValue = False
-            If ADConnectionManager.BackEndDatabase = emBackEndDataBase.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ImportedDataBaseName = String.Empty
             End If
 
@@ -361,9 +357,9 @@ Partial Public Class frmPowerSearchWizard
             intRowCount = intRowCount + 1
         Next
         If ListofServerNames.Count > 0 Then
-            If ADConnectionManager.BackEndDatabase = emBackEndDataBase.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = emBackEndDataBase.SQLDB Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
         End If
@@ -405,7 +401,7 @@ Partial Public Class frmPowerSearchWizard
         Dim lstServerValues As New List(Of String)
         For Each servername1 As String In Servernames
 
-            If ADConnectionManager.BackEndDatabase = emBackEndDataBase.SQLDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 strServerNames = strServerNames & "@srv" & lstServerValues.Count & ","
             Else
                 strServerNames = strServerNames & "?,"
@@ -415,14 +411,14 @@ Partial Public Class frmPowerSearchWizard
 
         If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strServerNames) Then strServerNames = Microsoft.VisualBasic.Left(strServerNames, Len(strServerNames) - 1)
 
-        If ADConnectionManager.BackEndDatabase = emBackEndDataBase.AccessDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilter) Then
                 strQuery = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in ( " & strServerNames & ")"
             Else
                 strData = {"Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in (", strServerNames, ")  And [Account Type] in (", strFilter, ") order by [Account Name]"}
                 strQuery = String.Concat(strData)
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = emBackEndDataBase.SQLDB Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilter) Then
                 strData = {"Select distinct [Account Name],[Account Type],[ServerName] from [", strDBName, "].dbo.[", ADConnectionManager.GetSQLTablesName, "EnumerationtblAllAccounts] where [ServerName] in ( ", strServerNames, ")"}
                 strQuery = String.Concat(strData)
@@ -436,7 +432,7 @@ Partial Public Class frmPowerSearchWizard
         rsOLEDB = Nothing
         cnSql = Nothing
         objgrdview.DataSource = Nothing
-        If ADConnectionManager.BackEndDatabase = emBackEndDataBase.AccessDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If ReportHelpers.OpenOLEDBConnection(conOLEDB, strDBName) Then
                 rsOLEDB = New OleDbDataAdapter(strQuery, conOLEDB)
                 For Each strServerValue As String In lstServerValues
@@ -449,7 +445,7 @@ Partial Public Class frmPowerSearchWizard
             End If
             ReportHelpers.CloseOLEDBConnection(conOLEDB)
         Else
-            If ADConnectionManager.BackEndDatabase = emBackEndDataBase.SQLDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If ReportHelpers.OpenSQLConnection(cnSql, "") Then
                     rsSql = New SqlDataAdapter(strQuery, cnSql)
                     For intParam As Integer = 0 To lstServerValues.Count - 1

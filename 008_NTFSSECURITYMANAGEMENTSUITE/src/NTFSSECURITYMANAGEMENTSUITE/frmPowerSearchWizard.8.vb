@@ -148,11 +148,11 @@ Partial Public Class frmPowerSearchWizard
         objConnection = Nothing : objRecordSet = Nothing : blnIsDBOpened = False : blnIsRecordSetOpened = False : strResName = String.Empty
         Try
             ' Any other backend value leaves blnIsDBOpened False, so an empty string is returned.
-            If (BackEndDatabase = V.Database.MsAccess) Then
+            If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
 
                 objConnection = CreateObject("ADODB.Connection")
                 blnIsDBOpened = ReportHelpers.OpenConnection(objConnection, GObj_DataHandler.DbName("Power Search"))
-            ElseIf (BackEndDatabase = V.Database.MsSQL) Then
+            ElseIf (BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                 blnIsDBOpened = ReportHelpers.OpenDBConnectionEx(objConnection, GObj_DataHandler.SingleSQLDbName("Power Search"))
                 ' Only SQL Server table names take the resource-name prefix.
                 strResName = GObj_DataHandler.GetTableResName("Power Search")
@@ -160,12 +160,12 @@ Partial Public Class frmPowerSearchWizard
 
             If (blnIsDBOpened = True) Then
 
-                If (BackEndDatabase = V.Database.MsAccess) Then
+                If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
 
                     objRecordSet = CreateObject("ADODB.Recordset")
                     blnIsRecordSetOpened = ReportHelpers.OpenRecordSet(objRecordSet, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName), objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
 
-                ElseIf (BackEndDatabase = V.Database.MsSQL) Then
+                ElseIf (BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
 
                     blnIsRecordSetOpened = mGlob.OpenRecordsetEx(objConnection, objRecordSet, "Select * from [" & GetSQLTablesName() & strResName & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
                 End If
@@ -190,14 +190,14 @@ Partial Public Class frmPowerSearchWizard
 
                     ' Recordsets and connections are closed with the helper that matches the
                     ' backend that opened them.
-                    If BackEndDatabase = V.Database.MsAccess Then
+                    If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(objRecordSet, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(objRecordSet)
                     End If
                 End If
 
-                If BackEndDatabase = V.Database.MsAccess Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objConnection)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objConnection)
@@ -237,7 +237,7 @@ Partial Public Class frmPowerSearchWizard
         ' With neither a report ID nor a task name, no query runs.
         If (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strReportID) = False Or NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strTaskName) = False) Then
 
-            If BackEndDatabase = V.Database.MsAccess Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 objConnection = CreateObject("ADODB.Connection")
                 blnIsDBOpened = ReportHelpers.OpenConnection(objConnection, strDBFullPath)
@@ -267,7 +267,7 @@ Partial Public Class frmPowerSearchWizard
 
                 strSQL = strSQL & strWhere
 
-                If BackEndDatabase = V.Database.MsAccess Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     objRecordSet = CreateObject("ADODB.Recordset")
                     blnIsRecordSetOpened = ReportHelpers.OpenRecordSet(objRecordSet, strSQL, objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
@@ -283,14 +283,14 @@ Partial Public Class frmPowerSearchWizard
                         blnHideIdenticalPermissions = IIf(objRecordSet("Hide Identical Permissions").Value = "Y", True, False)
                     End If
 
-                    If BackEndDatabase = V.Database.MsAccess Then
+                    If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(objRecordSet, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(objRecordSet)
                     End If
                 End If
 
-                If BackEndDatabase = V.Database.MsAccess Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objConnection)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objConnection)
@@ -302,7 +302,7 @@ Partial Public Class frmPowerSearchWizard
 ' is still assigned.
 L0:
         If (objRecordSet Is Nothing = False) Then
-            If BackEndDatabase = V.Database.MsAccess Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseRecordset(objRecordSet, True)
             Else
                 ReportHelpers.CloseRecordsetEx(objRecordSet)
@@ -310,7 +310,7 @@ L0:
         End If
 
         If (objConnection Is Nothing = False) Then
-            If BackEndDatabase = V.Database.MsAccess Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(objConnection)
             Else
                 ReportHelpers.CloseDBConnectionEx(objConnection)

@@ -48,8 +48,8 @@ Partial Class frmPowerSearchWizard
                 End If
             End If
             intWizardType = 255
-            LockWindowUpdate(Me.Handle.ToInt32)
-            LockWindowUpdate(0)
+            mGlob.LockWindowUpdate(Me.Handle.ToInt32)
+            mGlob.LockWindowUpdate(0)
             intWizardType = 255
             If intWizardType > 200 And intWizardType < 300 Then
                 If intWizardType > 220 Then

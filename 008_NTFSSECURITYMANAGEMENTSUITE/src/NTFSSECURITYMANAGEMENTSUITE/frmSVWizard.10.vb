@@ -90,7 +90,7 @@ Partial Public Class frmSVWizard
         End Try
     End Sub
 
-    Private Sub OnNoOpEvent(ByVal e As Object, ByVal m As System.EventArgs) Handles mam.Click
+    Private Sub OnNoOpEvent(ByVal e As Object, ByVal m As System.EventArgs)
     End Sub
 
     Private Sub OnShareNodeMouseClick(ByVal e As Object, ByVal m As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles tvwSecurityReport.NodeMouseDoubleClick

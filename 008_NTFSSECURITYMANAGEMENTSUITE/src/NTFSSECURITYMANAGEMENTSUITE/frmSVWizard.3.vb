@@ -6,7 +6,6 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
 Partial Public Class frmSVWizard
     Inherits System.Windows.Forms.Form
 
-    Private Const FolderHelpText As String = "Use the link 'Click here to add server or shared folder' to add the name of the server or " & "specific share folders. This will bring up a dialog to input servers and shares in several different ways. After selecting the list of " & "servers and/or shared folders, click the Edit Options button available for each entry to modify the default properties such as setting " & "folder levels for scanning each folder."
 
     Private Sub OnFormLoad(sender As Object, e As EventArgs) Handles MyBase.Load
         Cursor.Current = Cursors.WaitCursor

@@ -53,7 +53,7 @@ Partial Public Class frmSVWizard
             ' This drops the trailing comma added in the loop and wraps the quoted names in
             ' brackets for the IN clause.
             strSharePath = "(" & Strings.Left(strSharePath, Len(strSharePath) - 1) & ")"
-            If ADConnectionManager.BackEndDatabase = ConnectionType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConnection = CreateObject("ADODB.Connection")
                 If ReportHelpers.OpenConnection(objConnection, strServerName) Then
                     objRecordSet = CreateObject("ADODB.Recordset")
@@ -66,7 +66,7 @@ Partial Public Class frmSVWizard
                     End If
                     ReportHelpers.CloseConnection(objConnection)
                 End If
-            ElseIf ADConnectionManager.BackEndDatabase = ConnectionType.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If ReportHelpers.OpenDBConnectionEx(objConnection, strServerName) Then
                     ' The SQL Server table name carries the configured prefix, while Access uses
                     ' [tblShares]. Any other back end loads nothing.
@@ -123,11 +123,11 @@ Partial Public Class frmSVWizard
         Cursor.Current = Cursors.WaitCursor
         ' The database name is chosen by back end: the Access file name or the single SQL database
         ' name. The same expression is passed to LoadSharedFolders below.
-        If AnyStatusMissing(arrSharedFolders, "Reports-Enumeration-Shares", CType(IIf(ADConnectionManager.BackEndDatabase = ConnectionType.Access, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), String)) Then
+        If AnyStatusMissing(arrSharedFolders, "Reports-Enumeration-Shares", CType(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), String)) Then
             ' Credentials are collected before loading, and only when some host lacks a status.
             CollectDomainCredentials(arrSharedFolders)
         End If
-        Call LoadSharedFolders(FolderGridView, CType(IIf(ADConnectionManager.BackEndDatabase = ConnectionType.Access, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), String), SharedFolders, arrSharedFolders)
+        Call LoadSharedFolders(FolderGridView, CType(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), String), SharedFolders, arrSharedFolders)
         Me.UpdateButtonStates()
 
         ' This overrides the value set in UpdateButtonStates without its more-than-one-row
@@ -316,7 +316,7 @@ L2:     WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Mai
     ''' Adds a typed account in Domain Name\Account Name form to the account grid if it is valid and
     ''' not already listed.
     ''' </summary>
-    Private Sub AddAccount(ByVal e As Object, ByVal m As System.EventArgs) Handles cmdAddAccount.Click
+    Private Sub AddAccount(ByVal e As Object, ByVal m As System.EventArgs) Handles HelpButton.Click
         Dim blnListFound As Boolean
         Dim strAccntName As String = String.Empty
         Dim strUserName As String
@@ -359,7 +359,7 @@ L2:     WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Mai
     ''' Opens the account picker and, on OK, collects the checked users from the tree shown on its
     ''' active tab.
     ''' </summary>
-    Private Sub BrowseAccounts(ByVal e As Object, ByVal m As System.EventArgs) Handles cmdAddBrowse.Click
+    Private Sub BrowseAccounts(ByVal e As Object, ByVal m As System.EventArgs) Handles ClearSelectionButton.Click
         Dim drFrmAccLoadOpen As frmAccLoadDlg = New frmAccLoadDlg
         Dim lReturnValue As DialogResult = New DialogResult
         Try

@@ -226,7 +226,7 @@ Partial Public Class frmSVWizard
 
     End Sub
 
-    Private Sub ShowAccountsHelpTip(ByVal sender As Object, ByVal e As EventArgs) Handles btnMoreHelpUserInput.Click
+    Private Sub ShowAccountsHelpTip(ByVal sender As Object, ByVal e As EventArgs) Handles SelectButton.Click
 
         ' Only these four report keys have help text. Any other key shows no tip.
         If _selectedReport.ReportKey = "Report231" Then
@@ -269,7 +269,7 @@ Partial Public Class frmSVWizard
 
     End Sub
 
-    Private Sub ShowUserProfileTip(ByVal sender As Object, ByVal e As EventArgs) Handles btnMoreHelpProfile.Click
+    Private Sub ShowUserProfileTip(ByVal sender As Object, ByVal e As EventArgs) Handles AddAccountButton.Click
         ReportHelpers.ShowTipForUserProfile(ReportToolTip, DomainComboBox, DomainComboBox)
     End Sub
 
@@ -414,7 +414,7 @@ Partial Public Class frmSVWizard
     End Sub
 #End Region
 
-    Private Sub RunPermissionsReport(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnChoseServers.Click
+    Private Sub RunPermissionsReport(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddServer.Click
 
         On Error Resume Next
         Dim doRes As DialogResult

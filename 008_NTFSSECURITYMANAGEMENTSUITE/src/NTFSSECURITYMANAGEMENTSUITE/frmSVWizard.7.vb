@@ -39,8 +39,8 @@ Partial Public Class frmSVWizard
         If ADConnectionManager.BackEndDatabase = 0 Then
             conDCAllAccount = CreateObject("ADODB.Connection")
             rstDCAllAccount = CreateObject("ADODB.Recordset")
-            If OpenConnection(conDCAllAccount, strDBName) Then
-                If OpenRecordSet(rstDCAllAccount, strSQLDCAllAccount, conDCAllAccount, CursorTypes.adOpenForwardOnly, LockTypes.adLockBatchOptimistic) Then
+            If ReportHelpers.OpenConnection(conDCAllAccount, strDBName) Then
+                If ReportHelpers.OpenRecordSet(rstDCAllAccount, strSQLDCAllAccount, conDCAllAccount, CursorTypes.adOpenForwardOnly, LockTypes.adLockBatchOptimistic) Then
                     Do While Not rstDCAllAccount.EOF
                         ' The cancel flag is checked once per row, so a cancel stops the load
                         ' after the current account.
@@ -59,9 +59,9 @@ Partial Public Class frmSVWizard
             End If
             ' This close runs even when the connection failed to open. In the other branch the
             ' close runs only after a successful open.
-            CloseConnection(conDCAllAccount)
+            ReportHelpers.CloseConnection(conDCAllAccount)
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            If OpenDBConnectionEx(conDCAllAccount, strDBName) Then
+            If ReportHelpers.OpenDBConnectionEx(conDCAllAccount, strDBName) Then
                 If OpenRecordsetEx(conDCAllAccount, rstDCAllAccount, strSQLDCAllAccount) Then
                     Do While Not rstDCAllAccount.EOF
                         If _cancelRequested = True Then
@@ -74,7 +74,7 @@ Partial Public Class frmSVWizard
                         rstDCAllAccount.MoveNext()
                     Loop
                 End If
-                CloseDBConnectionEx(conDCAllAccount)
+                ReportHelpers.CloseDBConnectionEx(conDCAllAccount)
             End If
         End If
     End Sub
@@ -254,18 +254,18 @@ Partial Public Class frmSVWizard
             If ADConnectionManager.BackEndDatabase = 0 Then
                 DeleteTableRows("[tblFolderPermReportLevelOptions]", strAdCacheFile, "[ReportID] = " & Quotes(strReportId))
                 conADCache = CreateObject("ADODB.Connection")
-                blnOK = OpenConnection(conADCache, strAdCacheFile)
+                blnOK = ReportHelpers.OpenConnection(conADCache, strAdCacheFile)
             Else
                 ' For the SQL back end the table name carries the session ID, so each generation
                 ' session has its own options table.
-                ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & strReportGenSessionID & "tblFolderPermReportLevelOptions]", strAdCacheFile, "[ReportID] = " & Quotes(strReportId))
-                blnOK = OpenDBConnectionEx(conADCache, strAdCacheFile)
+                ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & strReportGenSessionID & "tblFolderPermReportLevelOptions]", strAdCacheFile, "[ReportID] = " & Quotes(strReportId))
+                blnOK = ReportHelpers.OpenDBConnectionEx(conADCache, strAdCacheFile)
             End If
             If blnOK Then
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     rstADCache = CreateObject("ADODB.Recordset")
                     ' WHERE 1=2 returns no rows. The recordset is opened only to take AddNew.
-                    blnOpen = OpenRecordSet(rstADCache, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE 1=2", conADCache, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
+                    blnOpen = ReportHelpers.OpenRecordSet(rstADCache, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE 1=2", conADCache, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
                     blnOpen = OpenRecordsetEx(conADCache, rstADCache, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & strReportGenSessionID & "tblFolderPermReportLevelOptions] WHERE 1=2")
                 End If
@@ -278,15 +278,15 @@ Partial Public Class frmSVWizard
                     rstADCache("Include Member") = strIncludeMember
                     rstADCache.Update()
                     If ADConnectionManager.BackEndDatabase = 0 Then
-                        CloseRecordset(rstADCache, True)
+                        ReportHelpers.CloseRecordset(rstADCache, True)
                     Else
-                        CloseRecordsetEx(rstADCache)
+                        ReportHelpers.CloseRecordsetEx(rstADCache)
                     End If
                 End If
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    CloseConnection(conADCache)
+                    ReportHelpers.CloseConnection(conADCache)
                 Else
-                    CloseDBConnectionEx(conADCache)
+                    ReportHelpers.CloseDBConnectionEx(conADCache)
                 End If
             End If
         End If
@@ -294,17 +294,17 @@ Partial Public Class frmSVWizard
 Reset_rec:
         If Not (rstADCache Is Nothing) Then
             If ADConnectionManager.BackEndDatabase = 0 Then
-                CloseRecordset(rstADCache, True)
+                ReportHelpers.CloseRecordset(rstADCache, True)
             Else
-                CloseRecordsetEx(rstADCache)
+                ReportHelpers.CloseRecordsetEx(rstADCache)
             End If
         End If
 
         If Not (conADCache Is Nothing) Then
             If ADConnectionManager.BackEndDatabase = 0 Then
-                CloseConnection(conADCache)
+                ReportHelpers.CloseConnection(conADCache)
             Else
-                CloseDBConnectionEx(conADCache)
+                ReportHelpers.CloseDBConnectionEx(conADCache)
             End If
         End If
         Exit Sub
@@ -324,8 +324,8 @@ err_Renamed:
         Dim strIncludeFiles As String = String.Empty
         Dim strIncludeMember As String = String.Empty
         If Not ISEmpty(strAdCacheDB) And Not ISEmpty(strReportId) Then
-            ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "SVtblFolderPermReportLevelOptions]", strAdCacheDB, "[ReportID] = " & Quotes(strReportId))
-            If OpenDBConnectionEx(conADCache, strAdCacheDB) Then
+            ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "SVtblFolderPermReportLevelOptions]", strAdCacheDB, "[ReportID] = " & Quotes(strReportId))
+            If ReportHelpers.OpenDBConnectionEx(conADCache, strAdCacheDB) Then
                 If OpenRecordsetEx(conADCache, rstADCache, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & "SVtblFolderPermReportLevelOptions] WHERE 1=2") Then
                     strIncludeFiles = IIf(blnIncludeFiles, "Y", "N")
                     strIncludeMember = IIf(blnIncludeMember, "Y", "N")
@@ -334,26 +334,26 @@ err_Renamed:
                     rstADCache("Include Files") = strIncludeFiles
                     rstADCache("Include Member") = strIncludeMember
                     rstADCache.Update()
-                    CloseRecordsetEx(rstADCache)
+                    ReportHelpers.CloseRecordsetEx(rstADCache)
                 End If
-                CloseDBConnectionEx(conADCache)
+                ReportHelpers.CloseDBConnectionEx(conADCache)
             End If
         End If
 
 Resume_rec:
         If Not (rstADCache Is Nothing) Then
             If ADConnectionManager.BackEndDatabase = 0 Then
-                CloseRecordset(rstADCache, True)
+                ReportHelpers.CloseRecordset(rstADCache, True)
             Else
-                CloseRecordsetEx(rstADCache)
+                ReportHelpers.CloseRecordsetEx(rstADCache)
             End If
         End If
 
         If Not (conADCache Is Nothing) Then
             If ADConnectionManager.BackEndDatabase = 0 Then
-                CloseConnection(conADCache)
+                ReportHelpers.CloseConnection(conADCache)
             Else
-                CloseDBConnectionEx(conADCache)
+                ReportHelpers.CloseDBConnectionEx(conADCache)
             End If
         End If
         Exit Sub
@@ -361,7 +361,7 @@ err_Renamed:
         WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmSVWizard", "SaveFolderPermLevelForSecurityVulnerabilitiesSQL")
         Resume Resume_rec
     End Sub
-    Private Sub ShowProfileTooltip(eventSender As System.Object, eventArgs As System.EventArgs) Handles Nd4uuZ.Click
+    Private Sub ShowProfileTooltip(eventSender As System.Object, eventArgs As System.EventArgs) Handles RefreshButton.Click
         ShowTipForUserProfile(ReportToolTip, ReportTypeComboBox, ReportTypeComboBox)
     End Sub
 

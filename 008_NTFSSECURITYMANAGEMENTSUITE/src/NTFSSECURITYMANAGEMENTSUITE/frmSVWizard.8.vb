@@ -413,7 +413,7 @@ PROC_ERR:
 
 #End Region
 
-    Private Sub FolderLevelsClick(sender As Object, e As EventArgs) Handles lOhHD.Click
+    Private Sub FolderLevelsClick(sender As Object, e As EventArgs) Handles RunButton.Click
 
         Dim frmFolderOptions As frmSVFolderOptions = Nothing
         Dim SuffixText() As String

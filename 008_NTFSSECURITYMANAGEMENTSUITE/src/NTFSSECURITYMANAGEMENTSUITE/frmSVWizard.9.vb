@@ -539,7 +539,7 @@ Err_Label:
 
 
 #Region "OnDefaultButtonKeyDown"
-    Private Sub OnDefaultButtonKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles grdExcludedFolders.KeyDown
+    Private Sub OnDefaultButtonKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles SearchTextBox.KeyDown
         If e.KeyValue = Keys.Enter Then
             AddAccount(HelpButton, New System.EventArgs)
         End If
