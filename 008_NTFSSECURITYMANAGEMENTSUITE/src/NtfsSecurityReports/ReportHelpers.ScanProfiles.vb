@@ -20,6 +20,16 @@ Partial Module ReportHelpers
         Return False
     End Function
 
+    ''' <summary>The domains of a saved scan profile and their count; False when none can be read.</summary>
+    Public Function GetDomainListForScanProfile(ByVal strProfileName As String, ByRef varDomainList As Object, ByRef varEntriesRead As Object) As Boolean
+        Return NewScanProfile().GetProfileDomainList(strProfileName, varDomainList, varEntriesRead)
+    End Function
+
+    ''' <summary>The computers of one domain of a saved scan profile and their count.</summary>
+    Public Function GetComputerListForScanProfile(ByVal strProfileName As String, ByVal strDomainName As String, ByRef varComputerList As Object, ByRef varEntriesRead As Object) As Boolean
+        Return NewScanProfile().GetProfileComputerList(strProfileName, strDomainName, varComputerList, varEntriesRead)
+    End Function
+
     ''' <summary>
     ''' Opens the scan profile manager with the given buttons; the profile list of cboProfiles (when
     ''' given) is loaded again afterwards and the applied profile selected. True when a profile was
