@@ -217,7 +217,7 @@ ErrorHandler:
             ElseIf Not NTFSSecurityManagementSuiteCommon.mGlob.GB_FullVersion Then
                 If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strTmpRelDomSerParam) Then
                     Dim RetValue As Boolean
-                    RetValue = ReportHelpers.LookupEvaluationDomainList(CStr(strTmpRelDomSerParam), NTFSSecurityManagementSuiteCommon.mVariables.gvarAppEvaluationDomainList)
+                    RetValue = mGlob.LookupEvaluationDomainList(CStr(strTmpRelDomSerParam), NTFSSecurityManagementSuiteCommon.mVariables.gvarAppEvaluationDomainList)
                     If RetValue = False Then
                         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
                         ReportHelpers.ShowAppEvalDomainRestrictionMessage()

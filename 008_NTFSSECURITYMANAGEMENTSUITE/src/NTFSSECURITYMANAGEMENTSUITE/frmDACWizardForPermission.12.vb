@@ -53,11 +53,11 @@ Partial Public Class frmDACWizardForPermission
                     ' same row set the wizard shows.
                     objInfo.SharedFoldersListCollection = _sharedFoldersCollection
                     objInfo.SourceSharedFoldersDataGridView = FolderGrid
-                    frmFolderOptions.gSharedFolderInfo = objInfo
-                    frmFolderOptions.ShowDialog()
+                    My.Forms.frmFolderOptions.gSharedFolderInfo = objInfo
+                    My.Forms.frmFolderOptions.ShowDialog()
                     ' Clearing the default form instance means the next edit builds a fresh
                     ' dialog, so nothing from this edit carries over.
-                    frmFolderOptions = Nothing
+                    My.Forms.frmFolderOptions = Nothing
                 End If
             ElseIf eventArgs.ColumnIndex = 4 Then 'Remove Button
 
@@ -467,10 +467,10 @@ Partial Public Class frmDACWizardForPermission
     Private Sub OnReportTreeNodeDoubleClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles tvwBuiltinReport.NodeMouseDoubleClick
         Try
             If e.Node.Text <> "DAC Reports" And Not VB.IsNothing(e.Node.Parent) Then
-                ' The node is selected first so that cmdSelect_Click acts on the node that was
+                ' The node is selected first so that GoToNextStep acts on the node that was
                 ' double-clicked.
                 tvwBuiltinReport.SelectedNode = e.Node
-                cmdSelect_Click(sender, e)
+                GoToNextStep(sender, e)
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, ex.Message, "NTFSSecurityManagementSuite-Main-frmBRWizardForPermission", "tvwBuiltinReport_NodeMouseDoubleClick")

@@ -302,20 +302,7 @@ Partial Public Class frmDACWizardForPermission
                         Dim sharedFolder As String = strSharedFolder
                         ' Invoke runs the row creation on the grid's UI thread and waits for it to
                         ' finish, so the row exists by the time this method returns.
-                        dgvSharedFoldersList.Invoke(New MethodInvoker(Sub()
-                                                                          lintIndex = grid.Rows.Add()
-                                                                          grid.Rows(lintIndex).Cells(0).Value = String.Concat(sharedFolder, strTemp)
-                                                                          grid.Rows(lintIndex).Cells(1).Value = blnIncludeSubFolders
-                                                                          grid.Rows(lintIndex).Cells(2).Value = "All"
-                                                                          grid.Rows(lintIndex).Cells(3).Value = "Edit..."
-                                                                          grid.Rows(lintIndex).Cells(4).Value = "Remove"
-
-                                                                          grid.Rows(lintIndex).Cells(3).Style.ForeColor = System.Drawing.Color.Blue
-                                                                          grid.Rows(lintIndex).Cells(3).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
-                                                                          grid.Rows(lintIndex).Cells(4).Style.ForeColor = System.Drawing.Color.Blue
-                                                                          grid.Rows(lintIndex).Cells(4).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
-                                                                          grid.Rows(lintIndex).Tag = serverName
-                                                                      End Sub))
+                        dgvSharedFoldersList.Invoke(New Action(Of DataGridView, String, Boolean, String)(AddressOf NtfsSecurityReports.ReportHelpers.AddFolderOptionsRow), grid, String.Concat(sharedFolder, strTemp), blnIncludeSubFolders, serverName)
                     Else
                         lintIndex = dgvSharedFoldersList.Rows.Add()
                         dgvSharedFoldersList.Rows(lintIndex).Cells(0).Value = String.Concat(strSharedFolder, strTemp)
@@ -535,7 +522,7 @@ Partial Public Class frmDACWizardForPermission
 #Region "AuditTextBox"
     Private Sub OnAddFolderKeyDown(ByVal sender As Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles txtFolderPath.KeyDown
         If eventArgs.KeyValue = 13 Then
-            Y2mOI(cmdAddFolder, New System.EventArgs())
+            AddFolder(cmdAddFolder, New System.EventArgs())
         End If
     End Sub
     Private Sub UpdateAddFolderButton(ByVal sender As Object, ByVal eventArgs As System.EventArgs) Handles txtFolderPath.TextChanged
@@ -546,7 +533,7 @@ Partial Public Class frmDACWizardForPermission
     Private Sub OnFolderPathKeyPress(ByVal sender As Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles txtFolderPath.KeyPress
         Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
         If KeyAscii = 13 Then
-            Y2mOI(Me.cmdAddFolder, New System.EventArgs())
+            AddFolder(Me.cmdAddFolder, New System.EventArgs())
         End If
 
         eventArgs.KeyChar = Chr(KeyAscii)

@@ -89,6 +89,104 @@ Partial Public Class frmDACWizardForPermission
         Call ToggleFrames()
     End Sub
 
+    ''' <summary>
+    ''' The Next button (cmdCancel; also reached from a double-click in the report
+    ''' tree and when the action pane opens the wizard). With text in the folder box it adds
+    ''' that folder and stays; on the last step (Finish) it hands the selection over and closes:
+    ''' the server list (GetGridViewElements) or the checked domains/servers (GetTreeElements).
+    ''' </summary>
+    Private Sub GoToNextStep(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click
+        On Error GoTo ErrHandler
+        ToolTipHints.RemoveAll()
+        ToolTipHelp.RemoveAll()
+        ToolTipFolder.RemoveAll()
+        If Me.ActiveControl IsNot Nothing AndAlso LCase(Me.ActiveControl.Name) = "txtfolderpath" AndAlso Len(Trim(txtFolderPath.Text)) > 0 Then
+            AddFolder(cmdAddFolder, New System.EventArgs())
+            Exit Sub
+        End If
+        If cmdCancel.Text = "&Finish" Then
+            If ServerGrid.Rows.Count > 1 Then
+                GetGridViewElements()
+            Else
+                GetTreeElements()
+            End If
+            Exit Sub
+        End If
+        If _currentStep < _selectedServerIndex Then _currentStep = _currentStep + 1
+        If IsInputFromActionPane Then
+            lblInfo.Text = "Step " & _currentStep - 1 & " of " & _selectedServerIndex - 1
+        Else
+            lblInfo.Text = "Step " & _currentStep & " of " & _selectedServerIndex
+        End If
+        cmdOK.Enabled = True
+        ToggleFrames()
+        Exit Sub
+ErrHandler:
+        WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmDACWizardForPermission", "cmdCancel_Click")
+    End Sub
+
+    ''' <summary>
+    ''' Shows the panel of the current step: the report list, then the domains/servers, then the
+    ''' accounts; the last step turns Next into Finish.
+    ''' </summary>
+    Private Sub ToggleFrames()
+        fraReportSelection.Visible = (_currentStep = 1)
+        fraServer.Visible = (_currentStep = 2)
+        frSelectAccounts.Visible = (_currentStep = 3)
+        frUserListServerSelection.Visible = False
+        frShareListServerSelection.Visible = False
+        frFolders.Visible = False
+        If fraServer.Visible Then fraServer.BringToFront()
+        If frSelectAccounts.Visible Then frSelectAccounts.BringToFront()
+        cmdOK.Enabled = _currentStep > 1 And Not (IsInputFromActionPane And _currentStep = 2)
+        cmdCancel.Text = IIf(_currentStep = _selectedServerIndex, "&Finish", "&Next")
+        UpdateStepInfo()
+    End Sub
+
+    ''' <summary>The Add button of the folder box: adds the typed UNC path to the folder grid.</summary>
+    Private Sub AddFolder(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdAddFolder.Click
+        Dim strFullName As String = Trim(txtFolderPath.Text)
+        Dim strComputer As String = String.Empty
+        If Not strFullName.StartsWith("\\") Then
+            MsgBox("Enter the folder as a UNC path, e.g. \\server\share\folder.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
+            Exit Sub
+        End If
+        If Not ReportHelpers.ListItemPresentBR(FolderGrid, strFullName) Then
+            NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strFullName, strComputer)
+            AddSharedFolderRow(FolderGrid, strFullName, _sharedFoldersCollection, strComputer)
+        End If
+        txtFolderPath.Text = String.Empty
+        UpdatePathButtonStates()
+    End Sub
+
+    ''' <summary>The Cancel button (cmdClose): the selection counts as cancelled and the wizard closes.</summary>
+    Private Sub CancelButton_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdClose.Click
+        _reportSelection.IsDialogCancelled = True
+        Me.Close()
+    End Sub
+
+    ''' <summary>The account grid: account, type and a Remove link, with the link row first.</summary>
+    Private Sub InitializeUsersListView()
+        UserGrid.AllowUserToAddRows = False
+        UserGrid.ReadOnly = True
+        UserGrid.RowHeadersVisible = False
+        UserGrid.Rows.Clear()
+        UserGrid.Columns.Clear()
+        UserGrid.Columns.Add("Account Name", "Account Name")
+        UserGrid.Columns.Add("Account Type", "Account Type")
+        UserGrid.Columns.Add("Remove", "Remove")
+        UserGrid.Rows.Add("Click here to add user or group accounts")
+        UserGrid.Rows(0).Cells(0).Style.ForeColor = Color.Blue
+        UserGrid.Rows(0).Cells(0).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
+        UserGrid.ClearSelection()
+    End Sub
+
+    Private Sub InitializeServerTree(ByRef ThistreeView As TreeView)
+        ThistreeView.Nodes.Clear()
+        ThistreeView.Nodes.Add("shares", "shares")
+        ThistreeView.Nodes.Add("dc", "dc")
+    End Sub
+
     Private Sub OnImportFromFileClicked(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdImportFolderUNCPathFromFile.Click
 
         ' Errors here are only logged, and the user gets no message.

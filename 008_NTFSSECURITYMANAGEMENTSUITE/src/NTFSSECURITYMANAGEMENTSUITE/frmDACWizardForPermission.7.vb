@@ -66,11 +66,11 @@ Partial Public Class frmDACWizardForPermission
 
         _searchInfo.OperationMode = True
         _searchInfo.ReportName = _reportSelection.ReportKey
-        _searchInfo.HostSelectionDescriptionType = NTFSSecurityManagementSuiteCommon.SearchInfo.PowerExportActionEnum.Servers
+        _searchInfo.HostSelectionDescriptionType = NTFSSecurityManagementSuiteCommon.SearchInfo.PowerExportActionEnum.PowerExportActionDefaultHostSelection
         If _reportSelection.ReportKey = "Report213" Or _reportSelection.ReportKey = "Report222" Or _reportSelection.ReportKey = "Report211" Or _reportSelection.ReportKey = "Report213" Or _reportSelection.ReportKey = "Report214" Then
-            _searchInfo.EnumObjectType = CStr(enumObjectSecurityEnumeration.Shares)
+            _searchInfo.EnumObjectType = CStr(1)
         Else
-            _searchInfo.EnumObjectType = CStr(enumObjectSecurityEnumeration.UA_Shares)
+            _searchInfo.EnumObjectType = CStr(2)
         End If
 
         Global.My.Forms.frmEnterpriseWithShares.gobjReportInfo = _searchInfo

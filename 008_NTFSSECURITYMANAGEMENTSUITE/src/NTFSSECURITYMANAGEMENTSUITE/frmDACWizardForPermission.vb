@@ -196,9 +196,9 @@ Partial Public Class frmDACWizardForPermission
         chkGlobalGroup.CheckState = CheckState.Checked
         _chkAllowInheritance.Checked = My.Settings.ReuseEnumeration
         InitializeFolderGrid(FolderGrid, False)
-        btn()
+        InitializeUsersListView()
         InitializeServerGrid()
-        bto(tvwSelected)
+        InitializeServerTree(tvwSelected)
         cmdAddFolder.Enabled = False
         _currentProfileName = "."
         If IsInputFromActionPane Then
@@ -217,11 +217,11 @@ Partial Public Class frmDACWizardForPermission
             End If
             Me.Text = "DAC Reports - " & _reportSelection.ReportName
             NtfsSecurityReports.ReportHelpers.FillTreeWithDomainsEX(tvwDomServers, _isProcessing, False, "unchecked", False)
-            ' A failure inside btp is passed over so the load can still restore the cursor. The
+            ' A failure inside GoToNextStep is passed over so the load can still restore the cursor. The
             ' call goes straight to the handler, so the Enabled = False set on cmdCancel above
             ' does not block it.
             On Error Resume Next
-            btp(cmdCancel, New EventArgs())
+            GoToNextStep(cmdCancel, New EventArgs())
         Else
             fraReportSelection.Visible = True
             fraReportSelection.BringToFront()

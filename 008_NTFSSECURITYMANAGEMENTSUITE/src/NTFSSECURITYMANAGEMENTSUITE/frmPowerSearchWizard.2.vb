@@ -391,7 +391,7 @@ Partial Public Class frmPowerSearchWizard
             ' Colons in the time part become dots, so the name never contains a colon.
             ' CStr(TimeOfDay) follows the current culture, so a time shown as "2:05:09 PM" becomes
             ' "2.05.09 PM" after the date.
-            TempReportName = Format(Today, "yyyy-MM-dd") & " " & Replace(CStr(TimeOfDay), ":", ".")
+            TempReportName = Microsoft.VisualBasic.Format(Today, "yyyy-MM-dd") & " " & Replace(CStr(TimeOfDay), ":", ".")
             ' The OK and Cancel buttons are reused as Back and Next, and both start disabled on
             ' the first step.
             cmdOK.Text = "&Back"

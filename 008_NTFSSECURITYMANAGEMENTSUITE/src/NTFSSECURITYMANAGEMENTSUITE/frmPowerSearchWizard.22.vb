@@ -49,11 +49,11 @@ Partial Public Class frmPowerSearchWizard
                 ' rows directly.
                 mySharedFolderInfo.SharedFoldersListCollection = _selectedShares
                 mySharedFolderInfo.SourceSharedFoldersDataGridView = GridFolderList
-                frmFolderOptions.gSharedFolderInfo = mySharedFolderInfo
+                My.Forms.frmFolderOptions.gSharedFolderInfo = mySharedFolderInfo
                 ' The info object is placed on the default form instance before the dialog opens.
                 ' Clearing that instance afterwards makes the next use start from a fresh form.
-                frmFolderOptions.ShowDialog()
-                frmFolderOptions = Nothing
+                My.Forms.frmFolderOptions.ShowDialog()
+                My.Forms.frmFolderOptions = Nothing
             ElseIf e.ColumnIndex = 4 Then
                 'Remove
                 If e.RowIndex = 0 Then Exit Sub

@@ -521,26 +521,7 @@ Partial Public Class frmPowerSearchWizard
                     If MObj_DataGridView.InvokeRequired Then
                         objGridView = MObj_DataGridView
                         strItemName = strName
-                        MObj_DataGridView.Invoke(New MethodInvoker(
-                        Sub()
-                            intRowIndex = objGridView.Rows.Add()
-                            ' Column layout: 0 name, 1 include subfolders, 2 level, 3 edit link, 4
-                            ' remove link. The Tag holds the domain. Both branches must keep this
-                            ' layout the same.
-                            objGridView.Rows(intRowIndex).Cells(0).Value = strItemName & strComputerName
-                            objGridView.Rows(intRowIndex).Cells(1).Value = blnInclude
-                            objGridView.Rows(intRowIndex).Cells(2).Value = "All"
-                            objGridView.Rows(intRowIndex).Cells(3).Value = "Edit..."
-                            objGridView.Rows(intRowIndex).Cells(4).Value = "Remove"
-
-                            objGridView.Rows(intRowIndex).Cells(3).Style.ForeColor = Color.Blue
-                            objGridView.Rows(intRowIndex).Cells(3).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
-                            objGridView.Rows(intRowIndex).Cells(4).Style.ForeColor = Color.Blue
-                            objGridView.Rows(intRowIndex).Cells(4).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
-
-                            objGridView.Rows(intRowIndex).Tag = strDomain
-
-                        End Sub))
+                        MObj_DataGridView.Invoke(New Action(Of DataGridView, String, Boolean, String)(AddressOf NtfsSecurityReports.ReportHelpers.AddFolderOptionsRow), objGridView, strItemName & strComputerName, blnInclude, strDomain)
                     Else
                         intRowIndex = MObj_DataGridView.Rows.Add()
                         MObj_DataGridView.Rows(intRowIndex).Cells(0).Value = strName & strComputerName

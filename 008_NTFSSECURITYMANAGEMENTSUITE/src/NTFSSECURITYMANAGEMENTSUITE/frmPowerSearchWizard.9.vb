@@ -83,9 +83,9 @@ Partial Class frmPowerSearchWizard
                                     objComputerTypes = Nothing
                                     ' Either lookup can return Nothing. The IsNothing checks keep
                                     ' UBound from being called on an empty result.
-                                    If GetDomainListForScanProfile(strProfile, objDomains, objDomainTypes) AndAlso Not IsNothing(objDomains) Then
+                                    If NtfsSecurityReports.ReportHelpers.GetDomainListForScanProfile(strProfile, objDomains, objDomainTypes) AndAlso Not IsNothing(objDomains) Then
                                         For intDomain = 0 To UBound(objDomains, 1)
-                                            If GetComputerListForScanProfile(strProfile, CStr(objDomains(intDomain)), objComputers, objComputerTypes) AndAlso Not IsNothing(objComputers) Then
+                                            If NtfsSecurityReports.ReportHelpers.GetComputerListForScanProfile(strProfile, CStr(objDomains(intDomain)), objComputers, objComputerTypes) AndAlso Not IsNothing(objComputers) Then
                                                 For intComputer = 0 To UBound(objComputers, 1)
                                                     ' Entries take the form "D" & domain & "\" &
                                                     ' computer, for example domain DOM and computer PC1
@@ -102,7 +102,7 @@ Partial Class frmPowerSearchWizard
                                     ' A profile that resolves to no computers writes no server
                                     ' rows.
                                     If lstComputers.Count > 0 Then
-                                        AddServersForPermissionsReportsInDB("Reports-Enumeration-UserGroups", lstComputers, strReportName, 1, strProfile)
+                                        AddServersForPermissionsReportsInDBInteractive(String.Join(",", lstComputers), "Reports-Enumeration-UserGroups", strReportName, 1, strProfile)
                                     End If
                                 End If
                                 If intEnumMode = 2 Then

@@ -196,11 +196,11 @@ Partial Public Class frmSVWizard
         ' code reading it sees what this handler sets.
         If NtfsSecurityReports.ReportHelpers.IsInputAlreadyGiven = False Then
             If IsInputFromActionPane = True Then
-                If IsFormActive = True Then
+                If Me.Visible = True Then
                     ' For the rest of this handler, a runtime error skips to the next statement
                     ' instead of raising an exception out of Activated.
                     On Error Resume Next
-                    If _currentStep = clsGlobVrbles.SVWizardSelectionType.AllShare Then
+                    If _currentStep = 2 Then
                         Dim oShare As Object
                         oShare = New Object
                         ' The flag is set only when the all-share step is current and the folder

@@ -296,7 +296,7 @@ PROC_ERR:
     End Function
 
     Private Sub CollectDomainCredentials(ByVal Computers As List(Of String))
-        Dim folderEnumerator As Enumerator = Nothing
+        Dim folderEnumerator As NTFSChangeAuditorAnalyser.Enumerator = Nothing
         Dim Lst_UserDomain As New List(Of DomainUserNameandPasswordInfo)
         Dim FolderList() As String = Nothing
 
@@ -304,7 +304,7 @@ PROC_ERR:
         ' must be set before it runs.
         StartupModule.GObj_DataHandler.GStr_Resource = "Vulnerabilities"
         StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
-        folderEnumerator = New Enumerator
+        folderEnumerator = New NTFSChangeAuditorAnalyser.Enumerator
         folderEnumerator.GObj_DataHandler = StartupModule.GObj_DataHandler
 
         If Not IsNothing(Computers) Then

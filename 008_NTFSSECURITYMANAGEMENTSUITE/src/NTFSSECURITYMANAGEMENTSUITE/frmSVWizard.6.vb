@@ -378,19 +378,7 @@ Partial Public Class frmSVWizard
                     If objSharedFolderListview.InvokeRequired Then
                         objGrid = objSharedFolderListview
                         strPrefix = strFolderPath
-                        objSharedFolderListview.Invoke(New MethodInvoker(Sub()
-                                                                             lngItemIndex = objGrid.Rows.Add()
-                                                                             objGrid.Rows(lngItemIndex).Cells(0).Value = strPrefix & tempDesc
-                                                                             objGrid.Rows(lngItemIndex).Cells(1).Value = blnIncludeSubFolders
-                                                                             objGrid.Rows(lngItemIndex).Cells(2).Value = "All"
-                                                                             objGrid.Rows(lngItemIndex).Cells(3).Value = "Edit..."
-                                                                             objGrid.Rows(lngItemIndex).Cells(4).Value = "Remove"
-                                                                             objGrid.Rows(lngItemIndex).Cells(3).Style.ForeColor = Color.Blue
-                                                                             objGrid.Rows(lngItemIndex).Cells(3).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
-                                                                             objGrid.Rows(lngItemIndex).Cells(4).Style.ForeColor = Color.Blue
-                                                                             objGrid.Rows(lngItemIndex).Cells(4).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
-                                                                             objGrid.Rows(lngItemIndex).Tag = domainName
-                                                                         End Sub))
+                        objSharedFolderListview.Invoke(New Action(Of DataGridView, String, Boolean, String)(AddressOf NtfsSecurityReports.ReportHelpers.AddFolderOptionsRow), objGrid, strPrefix & tempDesc, blnIncludeSubFolders, domainName)
                     Else
                         ' add item to collection for selected user name
                         lngItemIndex = objSharedFolderListview.Rows.Add()
@@ -427,7 +415,7 @@ Partial Public Class frmSVWizard
         _searchInfo.EnableApplyToOption = False
         _searchInfo.OperationMode = True
         _searchInfo.ReportName = _selectedReport.ReportKey
-        _searchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.HostDescriptionEnumeratedUsingFolders
+        _searchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
 
         ' The report info and the share-enumeration flag must be set before ShowDialog, because
         ' the dialog is shown with them already in place.
@@ -510,10 +498,10 @@ Partial Public Class frmSVWizard
                                 ' the string will comprise of server
                                 ' name with *$^&@ tuple combination
                                 If (objHostNode.Parent.Parent.Tag = "WKC" Or objHostNode.Parent.Parent.Tag = "DC" Or objHostNode.Parent.Parent.Tag = "SERVER") Then
-                                    AddSharedFolderRow(FolderGridView, objHostNode.Text, _
+                                    AddSharedFolderToListview(FolderGridView, objHostNode.Text, SharedFolders, _
                                                        objHostNode.Parent.Parent.Parent.Text)
                                 Else
-                                    AddSharedFolderRow(FolderGridView, objHostNode.Text, objHostNode.Parent.Parent.Text)
+                                    AddSharedFolderToListview(FolderGridView, objHostNode.Text, SharedFolders, objHostNode.Parent.Parent.Text)
                                 End If
                             End If
                         End If
@@ -526,6 +514,25 @@ Partial Public Class frmSVWizard
         Catch ex As Exception
             Call NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmSVWizard", "CollectSelectedShares")
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Adds the checked share nodes below PresentNode, at any depth, to the folder grid the way
+    ''' CollectSelectedShares adds the top nodes.
+    ''' </summary>
+    Public Sub SearchSharesSubNodes(ByRef PresentNode As TreeNode, ByVal blnIsCancelled As Boolean, ByVal blnCollect As Boolean)
+        Dim strTuple As String
+        For Each objNode As TreeNode In PresentNode.Nodes
+            strTuple = CStr(objNode.Tag)
+            If Not blnIsCancelled And objNode.ImageKey = "checked1" AndAlso Not String.IsNullOrEmpty(strTuple) AndAlso strTuple.StartsWith("*$^&@") Then
+                If (objNode.Parent.Parent.Tag = "WKC" Or objNode.Parent.Parent.Tag = "DC" Or objNode.Parent.Parent.Tag = "SERVER") Then
+                    AddSharedFolderToListview(FolderGridView, objNode.Text, SharedFolders, objNode.Parent.Parent.Parent.Text)
+                Else
+                    AddSharedFolderToListview(FolderGridView, objNode.Text, SharedFolders, objNode.Parent.Parent.Text)
+                End If
+            End If
+            SearchSharesSubNodes(objNode, blnIsCancelled, blnCollect)
+        Next
     End Sub
 
 End Class
