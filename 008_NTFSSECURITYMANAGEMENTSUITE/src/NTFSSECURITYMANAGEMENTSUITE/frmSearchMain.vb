@@ -598,10 +598,10 @@ Err_Handler:
 
             strTableName = String.Empty
 
-            ' With a combined database the table name has no prefix. Otherwise it is prefixed with
+            ' With one database per computer (MultipleDB) the table name has no prefix. Otherwise it is prefixed with
             ' GetSQLTablesName(). Either way "PowerSearch" goes before the base name. The space at
             ' the end of one table entry goes into the built name as written.
-            If (SQLDatabaseCreation = mGlob.SQLDatabaseCreation.CombineDB) Then
+            If (SQLDatabaseCreation = mGlob.SQLDatabaseCreation.MultipleDB) Then
                 strTableName = "[PowerSearch" & strTable & "]"
             Else
                 strTableName = "[" & GetSQLTablesName() & "PowerSearch" & strTable & "]"
