@@ -133,33 +133,26 @@ ErrHandler:
 
     Public Sub MnuNewDomains_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs)
 
-        Dim NewMDIChild As New DomainReportForm
+        Dim NewMDIChild As New NTFSSECURITYMANAGEMENTSUITE.frmBRWizardForPermission
 
         Me.Refresh()
         ' The pending tab name goes to just one new window and is then cleared, so only the next
         ' window opened uses it.
-        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(_pendingTabName) Then
-            NewMDIChild.SelectedTabNameFromAP = _pendingTabName
-        End If
-        NewMDIChild.Show()
+        RunBuiltinReportWizard(NewMDIChild, "Permissions", _pendingTabName)
         _pendingTabName = String.Empty
     End Sub
 
 
     Public Sub MnuNewReports_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs)
-        ' Set as an MDI child of this window before Show so it opens inside it.
-        My.Forms.frmViewBuiltinReports.MdiParent = CType(Me, Form)
+        ' The saved reports: the saved power searches, run into their report window.
         Me.Refresh()
-        My.Forms.frmViewBuiltinReports.Show()
+        RunSavedPowerSearch()
     End Sub
     Public Sub MnuNewResources_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs)
 
-        Dim NewMDIChild As New ResourcesForm
-        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(_pendingTabName) Then
-            NewMDIChild.SelectedTabNameFromAP = _pendingTabName
-        End If
+        Dim NewMDIChild As New NTFSSECURITYMANAGEMENTSUITE.frmBRWizard
         Me.Refresh()
-        NewMDIChild.Show()
+        RunBuiltinReportWizard(NewMDIChild, "Shares and Resources", _pendingTabName)
         _pendingTabName = String.Empty
 
     End Sub

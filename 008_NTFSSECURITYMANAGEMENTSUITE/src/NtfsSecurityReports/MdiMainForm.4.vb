@@ -54,20 +54,42 @@ Partial Friend Class MainForm
 	End Sub
 	
 	
+	''' <summary>
+	''' The built-in report wizards (permissions, shares and resources) run on a new selection of
+	''' their category; the action pane's pending report, if any, is the report to select. Unless
+	''' the wizard is cancelled, the report window opens on that selection as a child of this window
+	''' and collects it, as for the DAC reports.
+	''' </summary>
+	Private Sub RunBuiltinReportWizard(ByVal frmWizard As Form, ByVal strCategory As String, ByVal strReportKey As String)
+		Dim objReportSelectionInfo As New NTFSSECURITYMANAGEMENTSUITE.BuiltinReportSelectionInfo
+		Dim objfrmBuiltinReport As NTFSSECURITYMANAGEMENTSUITE.frmManagerReport
+		objReportSelectionInfo.ReportCategory = strCategory
+		objReportSelectionInfo.IspermissionReport = (strCategory = "Permissions")
+		If Not (ISEmpty(strReportKey)) Then objReportSelectionInfo.ReportKey = strReportKey
+		objReportSelectionInfo.IsDialogCancelled = True
+		CObj(frmWizard).BRSelectionInfoObject = objReportSelectionInfo
+		frmWizard.ShowDialog()
+		If Not objReportSelectionInfo.IsDialogCancelled Then
+			objfrmBuiltinReport = New NTFSSECURITYMANAGEMENTSUITE.frmManagerReport
+			objfrmBuiltinReport.BRSelectionInfoObject = objReportSelectionInfo
+			objfrmBuiltinReport.MdiParent = Me
+			objfrmBuiltinReport.Show()
+			objfrmBuiltinReport.BringToFront()
+			objfrmBuiltinReport.Collect(False)
+		End If
+	End Sub
+	
+	
 	Private Sub ShowStandardDomainReport()
 		Try
-			Dim objFrm As DomainReportForm
+			Dim objFrm As NTFSSECURITYMANAGEMENTSUITE.frmBRWizardForPermission
 			
-			objFrm = New DomainReportForm
+			objFrm = New NTFSSECURITYMANAGEMENTSUITE.frmBRWizardForPermission
 			
 			Call Refresh()
 			
 			' An empty tab name keeps the form's own default tab.
-			If Not (ISEmpty(_pendingTabName)) Then
-				objFrm.SelectedTabNameFromAP = _pendingTabName
-			End If
-			
-			Call objFrm.Show()
+			Call RunBuiltinReportWizard(objFrm, "Permissions", _pendingTabName)
 			
 			' Clearing the pending tab makes the next report open on its default tab.
 			_pendingTabName = String.Empty
@@ -80,18 +102,13 @@ Partial Friend Class MainForm
 	
 	Private Sub ShowStandardResourcesReport()
 		Try
-			Dim objfrmReports As ResourcesForm
+			Dim objfrmReports As NTFSSECURITYMANAGEMENTSUITE.frmBRWizard
 			
-			objfrmReports = New ResourcesForm
-			
-			If Not (ISEmpty(_pendingTabName)) Then
-				objfrmReports.SelectedTabNameFromAP = _pendingTabName
-			End If
-			
+			objfrmReports = New NTFSSECURITYMANAGEMENTSUITE.frmBRWizard
 			
 			Call Refresh()
 			
-			Call objfrmReports.Show()
+			Call RunBuiltinReportWizard(objfrmReports, "Shares and Resources", _pendingTabName)
 			
 			_pendingTabName = String.Empty
 			

@@ -169,6 +169,38 @@ Partial Friend Class MainForm
     End Sub
 
     ''' <summary>
+    ''' Saved power searches: the saved-search list (frmSearchMain) fills the selection of the search
+    ''' chosen to run; its report window then opens as a child of this window and collects it.
+    ''' </summary>
+    Private Sub RunSavedPowerSearch()
+        Dim ri As New BuiltinReportSelectionInfo()
+        Dim cmnsi As New NTFSSecurityManagementSuiteCommon.AuditInfoSelection()
+        Dim frmSaved As New frmSearchMain
+        Dim frmreportsearch As frmPowerSearchReports = Nothing
+        Try
+            ReportHelpers.IsSearchReport = True
+            frmSaved.MObjReportInfo = ri
+            frmSaved.MobjAuditInfo = cmnsi
+            If frmSaved.ShowDialog() = DialogResult.OK Then
+                frmreportsearch = New frmPowerSearchReports()
+                frmreportsearch.BRSelectionInfoObject = ri
+                If ri.IsAuditReport Then
+                    frmreportsearch.ASACLInfo = cmnsi
+                End If
+                frmreportsearch.MdiParent = Me
+                frmreportsearch.CurrentModuleLongName = "NTFS Security Auditor"
+                frmreportsearch.CurrentModuleShortName = "NTFSSecurityAuditor"
+                frmreportsearch.CurrentModuleVersion = "4.1.0"
+                frmreportsearch.Show()
+                frmreportsearch.BringToFront()
+                frmreportsearch.Collect(False)
+            End If
+        Catch exp As Exception
+            WriteToLog(Err.Number, Err.Description, MODULE_NAME, "SavedPowerSearch")
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Compares by form Name, not by type.
     ''' </summary>
     Private Shared Function IsEventViewerForm(ByVal frm As Form) As Boolean

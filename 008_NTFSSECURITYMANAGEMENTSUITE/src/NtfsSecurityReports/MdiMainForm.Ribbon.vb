@@ -93,6 +93,8 @@ Partial Friend Class MainForm
                 RunPermissionPowerSearch("DACL")
             Case "SACLPowerSearch"
                 RunPermissionPowerSearch("SACL")
+            Case "SavedPowerSearch"
+                RunSavedPowerSearch()
             Case "SecurityVulnerabilities"
                 RunSecurityVulnerabilitiesReport()
             Case "AboutNTFSSecurityManagementSuite"
