@@ -44,7 +44,7 @@ Partial Public Class frmBRWizardForPermission
             End If
             ' The Finish button follows the destination-folder grid, not the list passed in.
             ' Removing from any list re-checks it.
-            If dgvDestFolders.Rows.Count > 0 Then
+            If grdFolders.Rows.Count > 0 Then
                 FinishButton.Enabled = True
             Else
                 FinishButton.Enabled = False
@@ -67,7 +67,7 @@ Partial Public Class frmBRWizardForPermission
                     lvFolder.Items.Remove(iLVItem)
                 Next
             End If
-            If dgvDestFolders.Rows.Count > 0 Then
+            If grdFolders.Rows.Count > 0 Then
                 FinishButton.Enabled = True
             Else
                 FinishButton.Enabled = False
@@ -84,7 +84,7 @@ Partial Public Class frmBRWizardForPermission
             ' for them.
             If TargetComboBox.Items.Count > 0 AndAlso TargetComboBox.Text.ToString() <> "--Select a Profile--" And TargetComboBox.Text.ToString() <> "" Then
                 ReportHelpers.GetSavedUserAccounts(TargetComboBox.Text, dctUserAccounts)
-                Call AddAccountsFromProfile(dgvUserAccounts, dctUserAccounts)
+                Call AddAccountsFromProfile(grdSelectedAccounts, dctUserAccounts)
             End If
             ' Runs even when no profile was loaded, so the remove button matches the current grid.
             Call UpdateRemoveButtonState()
@@ -122,7 +122,7 @@ Partial Public Class frmBRWizardForPermission
     Private Sub ResetClicked(eventSender As Object, eventArgs As EventArgs) Handles cmdReset.Click
         Try
             'Clears the grid containing the list of user/group accounts added
-            If dgvUserAccounts.Rows.Count > 0 Then dgvUserAccounts.Rows.Clear()
+            If grdSelectedAccounts.Rows.Count > 0 Then grdSelectedAccounts.Rows.Clear()
             ' Puts back the placeholder that the profile handlers ignore.
             TargetComboBox.Text = "--Select a Profile--"
         Catch expError As Exception
@@ -162,7 +162,7 @@ Partial Public Class frmBRWizardForPermission
 
     ''' <summary>
     ''' Adds each share from a profile to the grid in this order: trim a trailing backslash, check
-    ''' the UNC form, skip paths already in dgvDestFolders, resolve the server's domain, check the
+    ''' the UNC form, skip paths already in grdFolders, resolve the server's domain, check the
     ''' path exists, add the row. A failure on one share skips only that share.
     ''' </summary>
     Public Sub AddSharesFromProfile(ByRef objListView As DataGridView, ByVal dctUserAccounts As List(Of ShareDomainWrapper))
@@ -184,7 +184,7 @@ Partial Public Class frmBRWizardForPermission
                         MsgBox("The share/folder UNC path """ & strShare & """ is incorrect.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
                         Continue For
                     End If
-                    If (ReportHelpers.ListItemPresentBR(dgvDestFolders, strShare)) Then
+                    If (ReportHelpers.ListItemPresentBR(grdFolders, strShare)) Then
                         Continue For
                     End If
 
@@ -311,9 +311,9 @@ Partial Public Class frmBRWizardForPermission
 
     Private Sub ToggleCustomFieldsEnabled(sender As Object, e As EventArgs)
         If chkCustomFields.Checked = True Then
-            cmdField.Enabled = True
+            btnCustomize.Enabled = True
         Else
-            cmdField.Enabled = False
+            btnCustomize.Enabled = False
         End If
     End Sub
 

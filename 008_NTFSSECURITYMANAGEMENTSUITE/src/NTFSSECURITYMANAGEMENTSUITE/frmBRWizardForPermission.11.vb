@@ -105,14 +105,14 @@ Partial Public Class frmBRWizardForPermission
                     ' that the path is not yet a key in col. That includes a folder added earlier
                     ' in this same loop, so a repeated path never gets a second grid row.
                     If Err.Number = 0 Then
-                        ' dgvWorkGrid is read by a counter that advances only on matched folders,
-                        ' so the Nth matched record takes its settings from the Nth dgvWorkGrid
+                        ' grdFolders is read by a counter that advances only on matched folders,
+                        ' so the Nth matched record takes its settings from the Nth grdFolders
                         ' row.
-                        sharedfolder.IncludeSubFolders = dgvWorkGrid.Rows(lngRowIndex).Cells(1).Value
-                        sharedfolder.SubFolderLevel = dgvWorkGrid.Rows(lngRowIndex).Cells(2).Value
+                        sharedfolder.IncludeSubFolders = grdFolders.Rows(lngRowIndex).Cells(1).Value
+                        sharedfolder.SubFolderLevel = grdFolders.Rows(lngRowIndex).Cells(2).Value
                         lngRowIndex = lngRowIndex + 1
                         ApplySubFolderSettings(DG.Rows(LCase(cFolderPath)), cFolderPath, sharedfolder.IncludeSubFolders, sharedfolder.SubFolderLevel, col)
-                        dgvWorkGrid.Rows(lngRowIndex).Selected = False
+                        grdFolders.Rows(lngRowIndex).Selected = False
 
                         GoTo GetNextRecord
                     Else 'New dummy Data to be set as shared folder not found

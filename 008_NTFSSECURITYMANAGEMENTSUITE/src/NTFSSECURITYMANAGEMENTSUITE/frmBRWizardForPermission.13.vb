@@ -48,7 +48,7 @@ Partial Public Class frmBRWizardForPermission
             ElseIf Not blnIsCancelled AndAlso Not String.IsNullOrEmpty(strSelectedServeOrShareValue) AndAlso PresentNode.Tag = "UserList" Then
                 objStatusUpdater.OnProcessStatusUpdate("Loading... user and group accounts from scan profiles")
                 NtfsSecurityReports.ReportHelpers.GetSavedUserAccounts(PresentNode.Text, lstAccount)
-                AddAccountsFromProfile(dgSelusers, lstAccount)
+                AddAccountsFromProfile(grdSelectedAccounts, lstAccount)
             End If
 
             If PresentNode.Nodes.Count > 0 Then

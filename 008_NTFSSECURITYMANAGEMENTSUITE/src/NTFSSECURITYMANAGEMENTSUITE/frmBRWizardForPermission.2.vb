@@ -116,31 +116,31 @@ Partial Public Class frmBRWizardForPermission
         Dim objException As Exception
         Try
             ''  Perform View Initialization for user/userlist
-            dgvUserList.AllowUserToAddRows = False
-            dgvUserList.AllowUserToResizeRows = False
-            dgvUserList.ReadOnly = True
-            dgvUserList.RowHeadersVisible = False
-            dgvUserList.Rows.Clear() '// Clear All Columns and Items
-            dgvUserList.Columns.Clear()
+            grdSelectedAccounts.AllowUserToAddRows = False
+            grdSelectedAccounts.AllowUserToResizeRows = False
+            grdSelectedAccounts.ReadOnly = True
+            grdSelectedAccounts.RowHeadersVisible = False
+            grdSelectedAccounts.Rows.Clear() '// Clear All Columns and Items
+            grdSelectedAccounts.Columns.Clear()
             '' add Coulmns
-            dgvUserList.Columns.Add("Account Name", "Account Name")
-            dgvUserList.Columns.Add("Account Type", "Account Type")
-            dgvUserList.Columns.Add("Remove", "Remove")
+            grdSelectedAccounts.Columns.Add("Account Name", "Account Name")
+            grdSelectedAccounts.Columns.Add("Account Type", "Account Type")
+            grdSelectedAccounts.Columns.Add("Remove", "Remove")
             '' Set Properties 
-            dgvUserList.Columns(0).SortMode = DataGridViewColumnSortMode.NotSortable
-            dgvUserList.Columns(1).SortMode = DataGridViewColumnSortMode.NotSortable
-            dgvUserList.Columns(2).SortMode = DataGridViewColumnSortMode.NotSortable
+            grdSelectedAccounts.Columns(0).SortMode = DataGridViewColumnSortMode.NotSortable
+            grdSelectedAccounts.Columns(1).SortMode = DataGridViewColumnSortMode.NotSortable
+            grdSelectedAccounts.Columns(2).SortMode = DataGridViewColumnSortMode.NotSortable
 
             ' These fractions also add up to 0.995, the same margin as the folder grid.
-            dgvUserList.Columns(0).Width = CInt((VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(dgvUserList.Width) * 0.6)))
-            dgvUserList.Columns(1).Width = CInt((VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(dgvUserList.Width) * 0.315)))
-            dgvUserList.Columns(2).Width = CInt((VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(dgvUserList.Width) * 0.08)))
+            grdSelectedAccounts.Columns(0).Width = CInt((VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(grdSelectedAccounts.Width) * 0.6)))
+            grdSelectedAccounts.Columns(1).Width = CInt((VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(grdSelectedAccounts.Width) * 0.315)))
+            grdSelectedAccounts.Columns(2).Width = CInt((VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(grdSelectedAccounts.Width) * 0.08)))
             ' This link row is always row 0. GoToNextStep treats a count of 1 as "no accounts
             ' chosen", so it must stay the only non-account row.
-            dgvUserList.Rows.Add("Click here to add user or group accounts")
-            dgvUserList.Rows(0).Cells(0).Style.ForeColor = Color.Blue
-            dgvUserList.Rows(0).Cells(0).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
-            dgvUserList.ClearSelection()
+            grdSelectedAccounts.Rows.Add("Click here to add user or group accounts")
+            grdSelectedAccounts.Rows(0).Cells(0).Style.ForeColor = Color.Blue
+            grdSelectedAccounts.Rows(0).Cells(0).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
+            grdSelectedAccounts.ClearSelection()
         Catch objException
             WriteToLog(Err.Number, objException.Message, "NTFSSecurityManagementSuite-Main-frmBRWizardForPermission", "InitializeUsersListViews")
         End Try
@@ -193,14 +193,14 @@ Partial Public Class frmBRWizardForPermission
             ' Here the key is not capped at 300, unlike in UpdateStepPrompts.
             If lngPermissionReportKey > 220 Then
                 ' A count of 1 means only the link row is present.
-                If dgvUserList.Rows.Count = 1 Then
+                If grdSelectedAccounts.Rows.Count = 1 Then
                     MsgBox("Select at least one user/group account.", MsgBoxStyle.Exclamation, GStr_MsgCap)
                     Exit Sub
                 End If
             End If
         End If
         '' Add check for selected objects to exclude
-        If Me.CurrentStep = 2 And chkExcludeAccounts.Checked = True And String.IsNullOrWhiteSpace(Me.FilterConditions) = True And Me.chkExcludeAccounts.Enabled = True And Me.chkExcludeAccounts.Visible = True Then
+        If Me.CurrentStep = 2 And chkFilterUsers.Checked = True And String.IsNullOrWhiteSpace(Me.FilterConditions) = True And Me.chkFilterUsers.Enabled = True And Me.chkFilterUsers.Visible = True Then
             MsgBox("Select at least one user/group account to exclude.", MsgBoxStyle.Exclamation, GStr_MsgCap)
             Exit Sub
         End If
@@ -266,7 +266,7 @@ ErrHandler:
             Exit Sub
         End If
 
-        If ListItemPresentBR(dgvFolderList, strFullName) = True Then
+        If ListItemPresentBR(grdFolders, strFullName) = True Then
             MsgBox("The specified share/folder UNC path already exists in the list.", MsgBoxStyle.Exclamation, GStr_MsgCap)
             Exit Sub
         End If
@@ -336,7 +336,7 @@ SetServerDomain:
                     GoTo CleanUp
                 End If
             End If
-            AddShareRow(dgvFolderList, strFullName, _selectedShares, strDomain)
+            AddShareRow(grdFolders, strFullName, _selectedShares, strDomain)
         Else
             'NOTE: after server name, it is considered as sub folder
             'in the given path.
@@ -349,7 +349,7 @@ SetServerDomain:
                     GoTo CleanUp
                 End If
             End If
-            AddShareRow(dgvFolderList, strFullName, _selectedShares, "")
+            AddShareRow(grdFolders, strFullName, _selectedShares, "")
         End If
 
         UpdateControlStates()

@@ -11,10 +11,10 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
         ''' <summary>
         ''' Gets toggled as per the wizard
         ''' </summary>
-        Public Sub ToggleFrames_12_5_2010()
+        Public Sub ToggleFrames()
             Dim mintReportIndex As Short, FirstNodeText As String = "", USERDB As String = ""
             Try
-                Call InstantiateBRFromParent()
+                Call UpdateStepPrompts()
                 ' // enables multi selection based on report choice
                 mintReportIndex = CType(Replace(_reportSelection.ReportKey, "Report", ""), Int16)
                 If (mintReportIndex > 200 And mintReportIndex < 300) And cmdCancel.Text = "&Finish" Then
@@ -56,16 +56,16 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                                 If InStr(FirstNodeText, "\") <> 0 Then
                                     FirstNodeText = Mid(FirstNodeText, InStr(FirstNodeText, "\") + 1)
                                 End If
-                                Call ReportHelpers.SaveAccountsListBR(ADL2Array, String.Empty, _reportSelection.ReportKey, FirstNodeText, StartupModule.GObj_DataHandler.DbName("Reports"), "")
+                                Call ReportHelpers.SaveAccountsListBR(grdSelectedAccounts, String.Empty, _reportSelection.ReportKey, FirstNodeText, StartupModule.GObj_DataHandler.DbName("Reports"), "")
                             End If
                         End If
                         ' This call also rewrites grid cells, cutting " (All Shares)" entries down
                         ' to the server path. It has to run before CommitFolderSelection, which
                         ' reads the same grid.
-                        Call SaveSharedFoldersToReport(FL2Arr, _reportSelection.ReportKey, _selectedShares, StartupModule.GObj_DataHandler.DbName("Reports"))
+                        Call SaveSharedFoldersToReport(grdFolders, _reportSelection.ReportKey, _selectedShares, StartupModule.GObj_DataHandler.DbName("Reports"))
                         ' An unchecked filter is saved as empty so conditions entered earlier do
                         ' not reach the report.
-                        If chkApplyFilter.Checked = False Then
+                        If chkFilterUsers.Checked = False Then
                             FilterConditions = String.Empty
                         End If
 
@@ -73,7 +73,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                         ' membership columns are appended to it only afterwards, in
                         ' CommitFolderSelection.
                         ReportHelpers.SaveFolderPermBuiltinReportLevelOptions(StartupModule.GObj_DataHandler.DbName("Reports"), _reportSelection.ReportKey, chkHideIdenticalPermissions.CheckState = CheckState.Checked, "", chkIncludeMembership.CheckState = CheckState.Checked, chkIncludeSID.CheckState = CheckState.Checked, "Y", "Y", "", "", "", "", "", False, "", "", "", False, chkExcludeInheritance.CheckState = CheckState.Checked, FilterConditions, CustomFields, chkIncludeMember.CheckState = CheckState.Checked, UnknownAccounts, DisabledAccounts, ExpiredAccounts, chkIncludefilesOwner.CheckState = CheckState.Checked)
-                        CommitFolderSelection(_reportSelection.ReportKey, FL2Arr)
+                        CommitFolderSelection(_reportSelection.ReportKey, grdFolders)
                     End If
                     ' OK and Close are enabled again because CommitFolderSelection keeps the form
                     ' open when no folder is selected. Cancel, which now reads Finish, stays
@@ -122,9 +122,9 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                             End If
 
                             InitializeServerTree(tvwSelected)
-                            Call InitializeFolderListView(FL2Arr, False)
+                            Call InitializeFolderListView(grdFolders, False)
                             lvwAccountsList.Items.Clear()
-                            ADL2Array.Rows.Clear()
+                            grdSelectedAccounts.Rows.Clear()
                             chkUser.CheckState = System.Windows.Forms.CheckState.Checked
                             chkLocalGroup.CheckState = System.Windows.Forms.CheckState.Checked
                             chkGlobalGroup.CheckState = System.Windows.Forms.CheckState.Checked
@@ -194,7 +194,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                             BuildAccountFilter(lvwAccountsList, FirstNodeText, StartupModule.GObj_DataHandler.DbName("Enumerator"))
                             Cursor.Current = Cursors.Default
                             ' Next or Finish is enabled only if the account grid holds rows.
-                            If ADL2Array.Rows.Count > 0 Then
+                            If grdSelectedAccounts.Rows.Count > 0 Then
                                 cmdCancel.Enabled = True
                             Else
                                 cmdCancel.Enabled = False
@@ -204,9 +204,9 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                             If AnyNodeMissingStatus(tvwSelected.Nodes("shares"), "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
                                 CollectSelectedShares2()
                             End If
-                            LoadSharesFromDatabase(FL2Arr, StartupModule.GObj_DataHandler.DbName("Enumerator"), _selectedShares)
+                            LoadSharesFromDatabase(grdFolders, StartupModule.GObj_DataHandler.DbName("Enumerator"), _selectedShares)
                             UpdateControlStates()
-                            cmdCancel.Enabled = ReportHelpers.IsAnySharedFolderSelectedInListviewBR(FL2Arr)
+                            cmdCancel.Enabled = ReportHelpers.IsAnySharedFolderSelectedInListviewBR(grdFolders)
                             Cursor.Current = Cursors.Default
                         End If
                     End If
@@ -248,9 +248,9 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                             If AnyNodeMissingStatus(tvwSelected.Nodes("shares"), "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
                                 CollectSelectedShares2()
                             End If
-                            LoadSharesFromDatabase(FL2Arr, StartupModule.GObj_DataHandler.DbName("Enumerator"), _selectedShares)
+                            LoadSharesFromDatabase(grdFolders, StartupModule.GObj_DataHandler.DbName("Enumerator"), _selectedShares)
                             UpdateControlStates()
-                            cmdCancel.Enabled = ReportHelpers.IsAnySharedFolderSelectedInListviewBR(FL2Arr)
+                            cmdCancel.Enabled = ReportHelpers.IsAnySharedFolderSelectedInListviewBR(grdFolders)
                             Cursor.Current = Cursors.Default
                             Me.frUserListServerSelection.Visible = False
                             Me.frShareListServerSelection.Visible = False

@@ -210,9 +210,9 @@ Partial Public Class frmBRWizardForPermission
 
                     Do While Not rsObject.EOF
 
-                        ' Rows always go to dgvSharedFolderList. AddShareRow skips paths already
+                        ' Rows always go to grdFolders. AddShareRow skips paths already
                         ' in the grid, and the DomainName value ends up in the row's Tag.
-                        Call AddShareRow(dgvSharedFolderList, rsObject("Share Path").Value, _selectedShares, rsObject("DomainName").Value)
+                        Call AddShareRow(grdFolders, rsObject("Share Path").Value, _selectedShares, rsObject("DomainName").Value)
                         rsObject.MoveNext()
                     Loop
                     ReportHelpers.CloseRecordset(rsObject, True)
@@ -223,20 +223,20 @@ Partial Public Class frmBRWizardForPermission
 
         ' AddShareRow clears the selection after every row, so the first row is selected only
         ' after the loop. The edit button needs a selected row.
-        If dgvSharedFolderList.Rows.Count > 0 Then
-            dgvSharedFolderList.Rows(0).Selected = True
+        If grdFolders.Rows.Count > 0 Then
+            grdFolders.Rows(0).Selected = True
         End If
     End Sub
 
     Private Sub UpdateControlStates()
         ' Every folder option depends on the grid having at least one row.
-        cmdEditFolderSettings.Enabled = dgvSharedFolderList.Rows.Count > 0
-        chkSelectAllFolders.Enabled = dgvSharedFolderList.Rows.Count > 0
-        chkHideIdenticalPermissions.Enabled = dgvSharedFolderList.Rows.Count > 0
-        chkIncludeMembership.Enabled = dgvSharedFolderList.Rows.Count > 0
-        chkIncludeSID.Enabled = dgvSharedFolderList.Rows.Count > 0
-        chkIncludeMember.Enabled = dgvSharedFolderList.Rows.Count > 0
-        chkIncludeFiles.Enabled = dgvSharedFolderList.Rows.Count > 0
+        cmdEditFolderSettings.Enabled = grdFolders.Rows.Count > 0
+        chkSelectAllFolders.Enabled = grdFolders.Rows.Count > 0
+        chkHideIdenticalPermissions.Enabled = grdFolders.Rows.Count > 0
+        chkIncludeMembership.Enabled = grdFolders.Rows.Count > 0
+        chkIncludeSID.Enabled = grdFolders.Rows.Count > 0
+        chkIncludeMember.Enabled = grdFolders.Rows.Count > 0
+        chkIncludeFiles.Enabled = grdFolders.Rows.Count > 0
 
         ' For these two reports the owner option is shown but kept off and unchecked.
         If _reportSelection.ReportKey = "Report222" Or _reportSelection.ReportKey = "Report223" Then
@@ -245,15 +245,15 @@ Partial Public Class frmBRWizardForPermission
             chkShowOwner.Enabled = False
             chkShowOwner.Checked = False
         Else
-            chkShowOwner.Enabled = dgvSharedFolderList.Rows.Count > 0
+            chkShowOwner.Enabled = grdFolders.Rows.Count > 0
             If Not chkShowOwner.Enabled Then
                 chkShowOwner.Checked = False
             End If
         End If
 
         ' Needs at least two rows and a selected folder.
-        cmdCancel.Enabled = dgvSharedFolderList.Rows.Count > 1 And IsAnySharedFolderSelectedInListviewBR(dgvSharedFolderList)
-        FinishButton.Enabled = dgvSharedFolderList.Rows.Count > 0
+        cmdCancel.Enabled = grdFolders.Rows.Count > 1 And IsAnySharedFolderSelectedInListviewBR(grdFolders)
+        FinishButton.Enabled = grdFolders.Rows.Count > 0
 
         ' These reports hide the inherited-from option and uncheck it, so an earlier choice cannot
         ' carry over.
@@ -262,11 +262,11 @@ Partial Public Class frmBRWizardForPermission
             chkShowInheritedFrom.Enabled = False
             chkShowInheritedFrom.Visible = False
         Else
-            chkShowInheritedFrom.Enabled = dgvSharedFolderList.Rows.Count > 0
+            chkShowInheritedFrom.Enabled = grdFolders.Rows.Count > 0
             chkShowInheritedFrom.Visible = True
         End If
 
-        cmdPreview.Enabled = dgvSharedFolderList.Rows.Count > 0
+        cmdPreview.Enabled = grdFolders.Rows.Count > 0
     End Sub
 
     Private Sub AddShareRow(ByRef source As System.Windows.Forms.DataGridView, ByRef key As String, ByRef pDictionary As Collection, ByVal sharedfoldername As String)
@@ -317,27 +317,7 @@ Partial Public Class frmBRWizardForPermission
                     If source.InvokeRequired Then
                         grid = source
                         strKey = key
-                        source.Invoke(New MethodInvoker(Sub()
-                                                            RowId = grid.Rows.Add()
-
-                                                            ' Columns: 0 is the path with its title, 1 is
-                                                            ' include subfolders, 2 is the level, and 3 and 4
-                                                            ' are the Edit and Remove links.
-                                                            grid.Rows(RowId).Cells(0).Value = strKey + strSharedFolderTitle
-                                                            grid.Rows(RowId).Cells(1).Value = blnIncludeSubFolders
-                                                            ' "All" here is the text that
-                                                            ' OnEditFolderSettingsClick maps to level 0.
-                                                            grid.Rows(RowId).Cells(2).Value = "All"
-                                                            grid.Rows(RowId).Cells(3).Value = "Edit..."
-                                                            grid.Rows(RowId).Cells(4).Value = "Remove"
-                                                            grid.Rows(RowId).Cells(3).Style.ForeColor = Color.Blue
-
-                                                            grid.Rows(RowId).Cells(3).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
-                                                            grid.Rows(RowId).Cells(4).Style.ForeColor = Color.Blue
-                                                            grid.Rows(RowId).Cells(4).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
-                                                            grid.Rows(RowId).Tag = sharedfoldername
-
-                                                        End Sub))
+                        source.Invoke(New Action(Of DataGridView, String, Boolean, String)(AddressOf NtfsSecurityReports.ReportHelpers.AddFolderOptionsRow), grid, strKey + strSharedFolderTitle, blnIncludeSubFolders, sharedfoldername)
                     Else
                         RowId = source.Rows.Add()
 
@@ -353,7 +333,7 @@ Partial Public Class frmBRWizardForPermission
                         source.Rows(RowId).Cells(4).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
                         source.Rows(RowId).Tag = sharedfoldername
                     End If
-                    dgvSharedFolderList.ClearSelection()
+                    grdFolders.ClearSelection()
                 End If
             End If
         End If
@@ -363,13 +343,13 @@ Partial Public Class frmBRWizardForPermission
     ''' Both buttons follow whether any account row exists.
     ''' </summary>
     Private Sub UpdateRemoveButtonState()
-        If dgvSelectedAccounts.Rows.Count > 0 Then
+        If grdSelectedAccounts.Rows.Count > 0 Then
             cmdRemoveAccntFromList.Enabled = True
         Else
             cmdRemoveAccntFromList.Enabled = False
         End If
 
-        If dgvSelectedAccounts.Rows.Count > 0 Then
+        If grdSelectedAccounts.Rows.Count > 0 Then
             cmdCancel.Enabled = True
         Else
             cmdCancel.Enabled = False
@@ -589,22 +569,22 @@ Partial Public Class frmBRWizardForPermission
     End Sub
 
     Private Sub OnEditFolderSettingsClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdEditFolderSettings.Click
-        If dgvSharedFolderList.SelectedRows.Count > 0 Then
+        If grdFolders.SelectedRows.Count > 0 Then
             Dim udtSharedFolder As New SharedFolderInfo
             ' This cell can carry the " (All Shares)" suffix added by AddShareRow.
-            udtSharedFolder.SharedFolderName = CStr(dgvSharedFolderList.SelectedRows.Item(0).Cells(0).Value)
-            udtSharedFolder.IncludeSubFolders = CBool(dgvSharedFolderList.SelectedRows.Item(0).Cells(1).Value)
+            udtSharedFolder.SharedFolderName = CStr(grdFolders.SelectedRows.Item(0).Cells(0).Value)
+            udtSharedFolder.IncludeSubFolders = CBool(grdFolders.SelectedRows.Item(0).Cells(1).Value)
             ' "All" and "Not Applicable" mean level 0. Any other text must convert to a Short, or
             ' CShort raises.
-            If dgvSharedFolderList.SelectedRows.Item(0).Cells(2).Value = "All" Or dgvSharedFolderList.SelectedRows.Item(0).Cells(2).Value = "Not Applicable" Then
+            If grdFolders.SelectedRows.Item(0).Cells(2).Value = "All" Or grdFolders.SelectedRows.Item(0).Cells(2).Value = "Not Applicable" Then
                 udtSharedFolder.SubFolderLevel = 0
             Else
-                udtSharedFolder.SubFolderLevel = CShort(dgvSharedFolderList.SelectedRows.Item(0).Cells(2).Value)
+                udtSharedFolder.SubFolderLevel = CShort(grdFolders.SelectedRows.Item(0).Cells(2).Value)
             End If
             ' The live collection and grid are passed by reference, so the dialog edits them in
             ' place.
             udtSharedFolder.SharedFoldersListCollection = _selectedShares
-            udtSharedFolder.SourceSharedFoldersDataGridView = dgvSharedFolderList
+            udtSharedFolder.SourceSharedFoldersDataGridView = grdFolders
             frmFolderOptions.gSharedFolderInfo = udtSharedFolder
             frmFolderOptions.ShowDialog()
             ' Setting the default instance to Nothing disposes it, so the next use builds a fresh
@@ -662,7 +642,7 @@ Partial Public Class frmBRWizardForPermission
 
     Private Sub OnRemoveAccountClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAddAccntToList.Click
         UpdateRemoveButtonState()
-        cmdCancel.Enabled = dgvSelectedAccounts.Rows.Count > 0
+        cmdCancel.Enabled = grdSelectedAccounts.Rows.Count > 0
     End Sub
 End Class
 End Namespace

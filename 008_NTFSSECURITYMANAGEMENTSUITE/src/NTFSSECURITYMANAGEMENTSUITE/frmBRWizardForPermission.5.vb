@@ -170,7 +170,7 @@ ErrHandler:
         End If
         lblInfo.Text = "Step " & CurrentStep & " of " & TotalSteps
         If CurrentStep = 1 Then
-            ToggleToSelectedTreeNodes()
+            UpdateStepPrompts()
         End If
         If CurrentStep = 1 Then
             ' Only nodes with the "Report" image key enable Next. Group nodes leave it disabled.
@@ -190,9 +190,9 @@ ErrHandler:
     End Sub
 
     Private Sub SelectAllFoldersChanged(ByVal sender As Object, ByVal e As System.EventArgs)
-        ModifyListItemCheckStateBR(Me.lstFolderList, (chkSelectAllFolders.CheckState = System.Windows.Forms.CheckState.Checked))
+        ModifyListItemCheckStateBR(Me.grdFolders, (chkSelectAllFolders.CheckState = System.Windows.Forms.CheckState.Checked))
         ' Next stays enabled only while at least one folder is checked.
-        cmdCancel.Enabled = IsAnySharedFolderSelectedInListviewBR(Me.lstFolderList)
+        cmdCancel.Enabled = IsAnySharedFolderSelectedInListviewBR(Me.grdFolders)
     End Sub
 
     Public Sub Prepare()
@@ -313,13 +313,13 @@ SkipGlobalGroupFailure:
                                 MsgBox("Unable to access """ & elstr & """", MsgBoxStyle.Exclamation, GStr_MsgCap)
                                 GoTo ContinueNext
                             End If
-                            AddShareRow(Me.lstFolderList, elstr, _selectedShares, strDomainName)
+                            AddShareRow(Me.grdFolders, elstr, _selectedShares, strDomainName)
                         Else
                             If Directory.Exists(elstr) = False And File.Exists(elstr) = False Then
                                 MsgBox("Unable to access """ & elstr & """", MsgBoxStyle.Exclamation, GStr_MsgCap)
                                 GoTo ContinueNext
                             End If
-                            AddShareRow(Me.lstFolderList, elstr, _selectedShares, "")
+                            AddShareRow(Me.grdFolders, elstr, _selectedShares, "")
                         End If
                         ' The import counts as successful if at least one row was added, even when
                         ' other entries were rejected.

@@ -43,7 +43,7 @@ Partial Public Class frmBRWizardForPermission
                     DbaRes = CreateObject("ADODB.Recordset")
                     If ReportHelpers.OpenRecordSet(DbaRes, "Select * from [tblShares] where [ServerName] in " & strSrcs & "", DBCon, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly) Then
                         While Not DbaRes.EOF
-                            AddShareRow(lstvwlist, DbaRes.Fields("Share Path").Value, _selectedShares, DbaRes!DomainName.value)
+                            AddShareRow(grdFolders, DbaRes.Fields("Share Path").Value, _selectedShares, DbaRes!DomainName.value)
 
                             DbaRes.MoveNext()
                         End While
@@ -58,7 +58,7 @@ Partial Public Class frmBRWizardForPermission
                     ' "EnumerationtblShares".
                     If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(DBCon, DbaRes, "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "EnumerationtblShares] where [ServerName] in " & strSrcs & "") = True Then
                         While Not DbaRes.EOF
-                            AddShareRow(lstvwlist, DbaRes.Fields("Share Path").Value, _selectedShares, DbaRes!DomainName.value)
+                            AddShareRow(grdFolders, DbaRes.Fields("Share Path").Value, _selectedShares, DbaRes!DomainName.value)
                             DbaRes.MoveNext()
                         End While
                         ReportHelpers.CloseRecordsetEx(DbaRes)
@@ -69,8 +69,8 @@ Partial Public Class frmBRWizardForPermission
         End If
 
         ' Selecting the first row also runs when the grid was already filled and no query ran.
-        If lstvwlist.Rows.Count > 0 Then
-            lstvwlist.Rows(0).Selected = True
+        If grdFolders.Rows.Count > 0 Then
+            grdFolders.Rows(0).Selected = True
         End If
     End Sub
     Private Sub ConfirmReportSelection(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles AddServer.Click
@@ -85,14 +85,14 @@ Partial Public Class frmBRWizardForPermission
         _searchInfo.EnableApplyToOption = False
         _searchInfo.OperationMode = True
         _searchInfo.ReportName = _reportSelection.ReportKey
-        _searchInfo.HostSelectionDescriptionType = NTFSSecurityManagementSuiteCommon.SearchInfo.PowerExportActionEnum.ReportName
+        _searchInfo.HostSelectionDescriptionType = NTFSSecurityManagementSuiteCommon.SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
         ' Only these keys are treated as share reports. Every other report enumerates users and
         ' groups.
         If _reportSelection.ReportKey = "Report213" Or _reportSelection.ReportKey = "Report222" Or _reportSelection.ReportKey = "Report211" Or _reportSelection.ReportKey = "Report213" _
        Or _reportSelection.ReportKey = "Report214" Then
-            _searchInfo.EnumObjectType = NTFSSecurityManagementSuiteCommon.SearchInfo.ReportType.ShareType
+            _searchInfo.EnumObjectType = CStr(1)
         Else
-            _searchInfo.EnumObjectType = NTFSSecurityManagementSuiteCommon.SearchInfo.ReportType.UserGroup
+            _searchInfo.EnumObjectType = CStr(2)
         End If
         My.Forms.frmEnterpriseWithShares.gobjReportInfo = _searchInfo
         frmShareSelection.blnNotEnumerateShare = True
@@ -116,7 +116,7 @@ Partial Public Class frmBRWizardForPermission
             End If
         End If
         ' Finish stays disabled until at least one share row is present.
-        FinishButton.Enabled = (lstvwlist.Rows.Count > 0)
+        FinishButton.Enabled = (grdFolders.Rows.Count > 0)
     End Sub
     Sub ProcessServerShareInput()
         Dim IReportID As Short
@@ -134,9 +134,9 @@ Partial Public Class frmBRWizardForPermission
             If AnySourceMissingStatus(objCol, "Reports-Enumeration-Shares", IIf((NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0), StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
                 Call CollectSharePaths(objCol)
             End If
-            Call FillSharesGrid(lstvwlist, IIf((NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0), StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), _selectedShares, objCol)
+            Call FillSharesGrid(grdFolders, IIf((NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0), StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), _selectedShares, objCol)
             Call UpdateControlStates()
-            cmdCancel.Enabled = ReportHelpers.IsAnySharedFolderSelectedInListviewBR(lstvwlist)
+            cmdCancel.Enabled = ReportHelpers.IsAnySharedFolderSelectedInListviewBR(grdFolders)
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         End If
     End Sub
@@ -151,9 +151,9 @@ Partial Public Class frmBRWizardForPermission
             If AnySourceMissingStatus(objCol, "Reports-Enumeration-Shares", IIf((NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0), StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
                 Call CollectSharePaths(objCol)
             End If
-            Call FillSharesGrid(lstvwlist, IIf((NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0), StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), _selectedShares, objCol)
+            Call FillSharesGrid(grdFolders, IIf((NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0), StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), _selectedShares, objCol)
             Call UpdateControlStates()
-            cmdCancel.Enabled = ReportHelpers.IsAnySharedFolderSelectedInListviewBR(lstvwlist)
+            cmdCancel.Enabled = ReportHelpers.IsAnySharedFolderSelectedInListviewBR(grdFolders)
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         End If
     End Sub

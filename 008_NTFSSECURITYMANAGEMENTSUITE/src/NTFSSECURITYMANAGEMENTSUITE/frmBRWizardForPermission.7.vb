@@ -83,10 +83,10 @@ Partial Public Class frmBRWizardForPermission
             blnStatus = NtfsSecurityReports.ReportHelpers.IsValidAccountNameForPermissionReport(AccountNameToBeCheck)
         End If
         If blnStatus = True Then
-            If NtfsSecurityReports.ReportHelpers.ListItemPresentBR(Me.lvwAccountList, AccountNameToBeCheck) = False Then
+            If NtfsSecurityReports.ReportHelpers.ListItemPresentBR(Me.grdSelectedAccounts, AccountNameToBeCheck) = False Then
                 ' The row stores the name lower-cased; the duplicate check above receives the
                 ' trimmed text as typed.
-                Me.lvwAccountList.Rows.Add(LCase(AccountNameToBeCheck))
+                Me.grdSelectedAccounts.Rows.Add(LCase(AccountNameToBeCheck))
                 ServerNameTextBox.Text = String.Empty
             Else
                 MessageBox.Show(mGlob.Quotes(AccountNameToBeCheck) & " already exists in the list.", NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -94,9 +94,9 @@ Partial Public Class frmBRWizardForPermission
         Else
             MessageBox.Show("Enter a valid account name in Domain Name\Account Name format.", NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
-        If lvwAccountList.Rows.Count > 0 Then
+        If grdSelectedAccounts.Rows.Count > 0 Then
             cmdRemoveAccntFromList.Enabled = True
-            lvwAccountList.Rows(0).Selected = False
+            grdSelectedAccounts.Rows(0).Selected = False
         Else
             cmdRemoveAccntFromList.Enabled = False
         End If
@@ -106,7 +106,7 @@ Partial Public Class frmBRWizardForPermission
 
         UpdateRemoveButtonState()
         ' cmdCancel is enabled only while at least one account is listed.
-        If (lvwAccountList.Rows.Count > 0) Then
+        If (grdSelectedAccounts.Rows.Count > 0) Then
             cmdCancel.Enabled = True
         Else
             cmdCancel.Enabled = False

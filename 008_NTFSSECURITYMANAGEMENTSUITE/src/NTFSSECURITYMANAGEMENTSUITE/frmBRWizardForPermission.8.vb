@@ -32,7 +32,7 @@ Partial Public Class frmBRWizardForPermission
                     Next
 
                 Case "AddProfileShares"
-                    AddSharesFromProfile(lvSharesInformation, _shareDomains)
+                    AddSharesFromProfile(grdFolders, _shareDomains)
 
                 Case "CollectSelectedShares"
                     If IsNothing(_selectedShares) Then _selectedShares = New Collection
@@ -63,7 +63,7 @@ Partial Public Class frmBRWizardForPermission
                             strDefSer = de.Key
                             ' Each value list must hold at least two entries; a shorter list
                             ' throws, and the catch below ends the remaining adds.
-                            AddUserIfAbsent(lvAllAccounts, de.Key, vv.Item(0).ToString(), vv.Item(1).ToString())
+                            AddUserIfAbsent(grdSelectedAccounts, de.Key, vv.Item(0).ToString(), vv.Item(1).ToString())
                         Next
                     End If
 
@@ -144,12 +144,12 @@ Partial Public Class frmBRWizardForPermission
                         ' Duplicates are matched on account name only, across every server loaded
                         ' so far, so the first server's row for a name wins and later ones are
                         ' skipped.
-                        If ReportHelpers.ListItemPresentBR(Me.lvAllAccounts, RS("Account Name").value.ToString) = False Then
-                            AddRowToGrid(Me.lvAllAccounts, RS("Account Name").value.ToString, RS("Account Type").value.ToString, RS("ServerName").value.ToString)
+                        If ReportHelpers.ListItemPresentBR(Me.grdSelectedAccounts, RS("Account Name").value.ToString) = False Then
+                            AddRowToGrid(Me.grdSelectedAccounts, RS("Account Name").value.ToString, RS("Account Type").value.ToString, RS("ServerName").value.ToString)
                             ' Assumes the new row is the last one in the grid; Control.Invoke
                             ' blocks until the UI thread has run, so the row exists by the time
                             ' this line runs.
-                            Me.lvAllAccounts.Rows(lvAllAccounts.Rows.Count - 1).Selected = True
+                            Me.grdSelectedAccounts.Rows(grdSelectedAccounts.Rows.Count - 1).Selected = True
                         End If
                         RS.MoveNext()
                     End While
@@ -164,9 +164,9 @@ Partial Public Class frmBRWizardForPermission
                     While Not RS.EOF
                         If _cancelRequested Then Exit While
 
-                        If ReportHelpers.ListItemPresentBR(Me.lvAllAccounts, RS("Account Name").value.ToString) = False Then
-                            AddRowToGrid(Me.lvAllAccounts, RS("Account Name").value.ToString, RS("Account Type").value.ToString, RS("ServerName").value.ToString)
-                            Me.lvAllAccounts.Rows(lvAllAccounts.Rows.Count - 1).Selected = True
+                        If ReportHelpers.ListItemPresentBR(Me.grdSelectedAccounts, RS("Account Name").value.ToString) = False Then
+                            AddRowToGrid(Me.grdSelectedAccounts, RS("Account Name").value.ToString, RS("Account Type").value.ToString, RS("ServerName").value.ToString)
+                            Me.grdSelectedAccounts.Rows(grdSelectedAccounts.Rows.Count - 1).Selected = True
                         End If
                         RS.MoveNext()
                     End While
@@ -175,6 +175,28 @@ Partial Public Class frmBRWizardForPermission
             End If
         End If
     End Sub
+
+    ''' <summary>
+    ''' One account row (name, type, server) waiting to be added to a grid; AddAccountRow adds it on
+    ''' the grid's own thread when AddRowToGrid runs on another.
+    ''' </summary>
+    Private Class AccountRow
+        Public AccountName As String
+        Public AccountDetail As String
+        Public AccountSid As String
+        Public Grid As DataGridView
+        Public RowIndex As Integer
+
+        Public Sub AddAccountRow()
+            RowIndex = Grid.Rows.Add
+            Grid.Rows(RowIndex).Cells(0).Value = AccountName
+            Grid.Rows(RowIndex).Cells(1).Value = AccountDetail
+            Grid.Rows(RowIndex).Cells(2).Value = "Remove"
+            Grid.Rows(RowIndex).Cells(2).Style.ForeColor = Color.Blue
+            Grid.Rows(RowIndex).Cells(2).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
+            Grid.Rows(RowIndex).Tag = AccountSid
+        End Sub
+    End Class
 
     'Load the DC or Domain Member Server Account to DC listview
     Private Sub AddRowToGrid(ByRef dgObject As DataGridView, ByVal strAccountName As String, ByVal strAccountType As String, ByVal strServerName As String)
@@ -227,9 +249,9 @@ Partial Public Class frmBRWizardForPermission
                 If ReportHelpers.OpenRecordSet(RS, strQuery, dbConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockBatchOptimistic) = True Then
                     While Not RS.EOF
                         If _cancelRequested Then Exit While
-                        If ReportHelpers.ListItemPresentBR(Me.lvAllAccounts, RS("Account Name").value.ToString) = False Then
-                            AddRowToGrid(Me.lvAllAccounts, RS("Account Name").value.ToString, RS("Account Type").value.ToString, RS("ServerName").value.ToString)
-                            Me.lvAllAccounts.Rows(lvAllAccounts.Rows.Count - 1).Selected = True
+                        If ReportHelpers.ListItemPresentBR(Me.grdSelectedAccounts, RS("Account Name").value.ToString) = False Then
+                            AddRowToGrid(Me.grdSelectedAccounts, RS("Account Name").value.ToString, RS("Account Type").value.ToString, RS("ServerName").value.ToString)
+                            Me.grdSelectedAccounts.Rows(grdSelectedAccounts.Rows.Count - 1).Selected = True
                         End If
                         RS.MoveNext()
                     End While
@@ -242,9 +264,9 @@ Partial Public Class frmBRWizardForPermission
                     While Not RS.EOF
                         If _cancelRequested Then Exit While
 
-                        If ReportHelpers.ListItemPresentBR(Me.lvAllAccounts, RS("Account Name").value.ToString) = False Then
-                            AddRowToGrid(Me.lvAllAccounts, RS("Account Name").value.ToString, RS("Account Type").value.ToString, RS("ServerName").value.ToString)
-                            Me.lvAllAccounts.Rows(lvAllAccounts.Rows.Count - 1).Selected = True
+                        If ReportHelpers.ListItemPresentBR(Me.grdSelectedAccounts, RS("Account Name").value.ToString) = False Then
+                            AddRowToGrid(Me.grdSelectedAccounts, RS("Account Name").value.ToString, RS("Account Type").value.ToString, RS("ServerName").value.ToString)
+                            Me.grdSelectedAccounts.Rows(grdSelectedAccounts.Rows.Count - 1).Selected = True
                         End If
                         RS.MoveNext()
                     End While

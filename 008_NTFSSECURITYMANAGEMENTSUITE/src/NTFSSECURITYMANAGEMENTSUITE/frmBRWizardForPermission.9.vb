@@ -12,7 +12,7 @@ Partial Public Class frmBRWizardForPermission
 
     ''' <summary>
     ''' Walks the top-level nodes of the share tree. blnCollect fills _selectedShares; when not
-    ''' cancelled, checked share nodes also get a row in kvy. Nodes tagged "server" or "scanserver"
+    ''' cancelled, checked share nodes also get a row in grdFolders. Nodes tagged "server" or "scanserver"
     ''' are never collected at this level.
     ''' </summary>
     Public Sub CollectSelectedShares(ByRef trvShareFolder As TreeView, ByVal blnIsCanelled As Boolean, ByVal blnCollect As Boolean)
@@ -54,9 +54,9 @@ Partial Public Class frmBRWizardForPermission
                         ' great-grandparent's text. Otherwise it is the grandparent's text. The
                         ' node needs that many ancestors.
                         If (TreeNodes.Parent.Parent.Tag = "WKC") Or (TreeNodes.Parent.Parent.Tag = "DC") Or (TreeNodes.Parent.Parent.Tag = "SERVER") Then
-                            AddSharedFolderRow(kvy, TreeNodes.Text, TreeNodes.Parent.Parent.Parent.Text)
+                            AddSharedFolderRow(grdFolders, TreeNodes.Text, TreeNodes.Parent.Parent.Parent.Text)
                         Else
-                            AddSharedFolderRow(kvy, TreeNodes.Text, TreeNodes.Parent.Parent.Text)
+                            AddSharedFolderRow(grdFolders, TreeNodes.Text, TreeNodes.Parent.Parent.Text)
                         End If
 
                     End If
@@ -107,14 +107,14 @@ Partial Public Class frmBRWizardForPermission
             End If
             If Not blnIsCancelled AndAlso (Not String.IsNullOrEmpty(sNodeTag) AndAlso sNodeTag.StartsWith("*$^&@")) Then
                 If (PresentNode.Parent.Parent.Tag = "WKC") Or (PresentNode.Parent.Parent.Tag = "DC") Or (PresentNode.Parent.Parent.Tag = "SERVER") Then
-                    AddSharedFolderRow(kvy, PresentNode.Text, PresentNode.Parent.Parent.Parent.Text)
+                    AddSharedFolderRow(grdFolders, PresentNode.Text, PresentNode.Parent.Parent.Parent.Text)
                 Else
-                    AddSharedFolderRow(kvy, PresentNode.Text, PresentNode.Parent.Parent.Text)
+                    AddSharedFolderRow(grdFolders, PresentNode.Text, PresentNode.Parent.Parent.Text)
                 End If
             ElseIf Not blnIsCancelled AndAlso String.IsNullOrEmpty(sNodeTag) = False AndAlso PresentNode.Tag = "ShareList" Then
                 NtfsSecurityReports.ReportHelpers.GetSavedShareFolders(PresentNode.Text, savedSharePaths)
                 _shareDomains = savedSharePaths
-                AddSharesFromProfile(kvy, savedSharePaths)
+                AddSharesFromProfile(grdFolders, savedSharePaths)
             End If
 
             If PresentNode.Nodes.Count > 0 Then
@@ -150,15 +150,15 @@ Partial Public Class frmBRWizardForPermission
                             sNodeTag = TreeNodes.Tag
                             If Not blnIsCancelled AndAlso (Not String.IsNullOrEmpty(sNodeTag) AndAlso sNodeTag.StartsWith("*$^&@")) Then
                                 If (TreeNodes.Parent.Parent.Tag = "WKC") Or (TreeNodes.Parent.Parent.Tag = "DC") Or (TreeNodes.Parent.Parent.Tag = "SERVER") Then
-                                    AddSharedFolderRow(kvy, TreeNodes.Text, TreeNodes.Parent.Parent.Parent.Text)
+                                    AddSharedFolderRow(grdFolders, TreeNodes.Text, TreeNodes.Parent.Parent.Parent.Text)
                                 Else
-                                    AddSharedFolderRow(kvy, TreeNodes.Text, TreeNodes.Parent.Parent.Text)
+                                    AddSharedFolderRow(grdFolders, TreeNodes.Text, TreeNodes.Parent.Parent.Text)
                                 End If
                             End If
                         ElseIf (TreeNodes.ImageKey = "checked1") And TreeNodes.Tag = "scanserver" Then
                             sNodeTag = TreeNodes.Tag
                             If Not blnIsCancelled AndAlso (Not String.IsNullOrEmpty(sNodeTag)) Then
-                                AddSharedFolderRow(kvy, TreeNodes.Text, TreeNodes.Parent.Text)
+                                AddSharedFolderRow(grdFolders, TreeNodes.Text, TreeNodes.Parent.Text)
                             End If
                         End If
                     End If
@@ -262,7 +262,7 @@ Partial Public Class frmBRWizardForPermission
     End Sub
     ''' <summary>
     ''' Same walk as CollectSelectedShares, but for the user tree. Checked nodes with the marker
-    ''' prefix become rows in kvz; blnCollect is only passed on.
+    ''' prefix become rows in grdSelectedAccounts; blnCollect is only passed on.
     ''' </summary>
     Public Sub CollectSelectedUsers(ByRef trvShareFolder As TreeView, ByVal blnIsCanelled As Boolean, ByVal blnCollect As Boolean)
         Dim sNodeTag As String = String.Empty
@@ -282,7 +282,7 @@ Partial Public Class frmBRWizardForPermission
                     ' parent's text as the path.
                     sShareName = sNodeTag.Replace("*$^&@", "").Trim
                     If Not blnIsCanelled AndAlso (Not String.IsNullOrEmpty(sNodeTag) AndAlso sNodeTag.StartsWith("*$^&@")) Then
-                        AddUserIfAbsent(kvz, TreeNodes.Text, sShareName, TreeNodes.Parent.Text)
+                        AddUserIfAbsent(grdSelectedAccounts, TreeNodes.Text, sShareName, TreeNodes.Parent.Text)
 
                     End If
                 End If
@@ -317,10 +317,10 @@ Partial Public Class frmBRWizardForPermission
             sShareName = sNodeTag.Replace("*$^&@", "").Trim
 
             If Not blnIsCancelled AndAlso Not String.IsNullOrEmpty(sNodeTag) AndAlso sNodeTag.StartsWith("*$^&@") Then
-                AddUserIfAbsent(kvy, PresentNode.Text, sShareName, PresentNode.Parent.Text)
+                AddUserIfAbsent(grdFolders, PresentNode.Text, sShareName, PresentNode.Parent.Text)
             ElseIf Not blnIsCancelled AndAlso Not String.IsNullOrEmpty(sNodeTag) AndAlso PresentNode.Tag = "UserList" Then
                 NtfsSecurityReports.ReportHelpers.GetSavedUserAccounts(PresentNode.Text, savedUserAccounts)
-                AddAccountsFromProfile(kvz, savedUserAccounts)
+                AddAccountsFromProfile(grdSelectedAccounts, savedUserAccounts)
             End If
 
 
@@ -335,7 +335,7 @@ Partial Public Class frmBRWizardForPermission
                             sNodeTag = TreeNodes.Tag
                             sShareName = sNodeTag.Replace("*$^&@", "").Trim
                             If Not blnIsCancelled AndAlso (Not String.IsNullOrEmpty(sNodeTag) AndAlso sNodeTag.StartsWith("*$^&@")) Then
-                                AddUserIfAbsent(kvy, TreeNodes.Text, sShareName, TreeNodes.Parent.Text)
+                                AddUserIfAbsent(grdFolders, TreeNodes.Text, sShareName, TreeNodes.Parent.Text)
 
                             End If
 
@@ -405,14 +405,14 @@ Partial Public Class frmBRWizardForPermission
         End Try
     End Sub
     ''' <summary>
-    ''' Both the presence check and the add use kvz, whatever grid is passed in. Callers passing kvy
-    ''' still fill kvz.
+    ''' Both the presence check and the add use grdSelectedAccounts, whatever grid is passed in. Callers passing grdFolders
+    ''' still fill grdSelectedAccounts.
     ''' </summary>
     Private Sub AddUserIfAbsent(ByRef lstvwUsers As DataGridView, ByRef strUserName As String, ByRef strDomainName As String, path As String)
 
         Try
-            If NtfsSecurityReports.ReportHelpers.ListItemPresentBR(kvz, strUserName) = False Then
-                Call AddRowToGrid(kvz, strUserName, strDomainName, path)
+            If NtfsSecurityReports.ReportHelpers.ListItemPresentBR(grdSelectedAccounts, strUserName) = False Then
+                Call AddRowToGrid(grdSelectedAccounts, strUserName, strDomainName, path)
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmBRWizardForPermission", "AddCollectedUsersToListview")

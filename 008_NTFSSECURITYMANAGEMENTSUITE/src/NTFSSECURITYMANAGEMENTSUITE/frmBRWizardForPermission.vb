@@ -169,6 +169,68 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
 
 #End Region
 
+        ''' <summary>
+        ''' Options the code sets and reads that this form's designer does not place (owner, inherited
+        ''' from, resolve names, preview, custom-field check): they stay off the form, unchecked.
+        ''' </summary>
+        Friend WithEvents chkShowOwner As New System.Windows.Forms.CheckBox
+        Friend WithEvents lblShowOwner As New System.Windows.Forms.Label
+        Friend WithEvents chkShowInheritedFrom As New System.Windows.Forms.CheckBox
+        Friend WithEvents cbIncludeOwner As New System.Windows.Forms.CheckBox
+        Friend WithEvents cbResolveAccNam As New System.Windows.Forms.CheckBox
+        Friend WithEvents chkIncludefilesOwner As New System.Windows.Forms.CheckBox
+        Friend WithEvents chkCustomFields As New System.Windows.Forms.CheckBox
+        Friend WithEvents cmdPreview As New System.Windows.Forms.Button
+
+        ''' <summary>
+        ''' The selection the caller hands in before showing the wizard; the wizard fills it and clears
+        ''' IsDialogCancelled on Finish.
+        ''' </summary>
+        Public WriteOnly Property BRSelectionInfoObject() As BuiltinReportSelectionInfo
+            Set(ByVal value As BuiltinReportSelectionInfo)
+                _reportSelection = value
+            End Set
+        End Property
+
+        Public Property IsInputFromActionPane() As Boolean
+            Get
+                Return _isBusy
+            End Get
+            Set(ByVal value As Boolean)
+                _isBusy = value
+            End Set
+        End Property
+
+        ''' <summary>The object type (folders or files) of the selected permission report.</summary>
+        Public Property ObjectType() As NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum
+            Get
+                Return _objectType
+            End Get
+            Set(ByVal value As NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum)
+                _objectType = value
+            End Set
+        End Property
+
+        ''' <summary>True while a saved (scheduled) task is edited rather than a new one made.</summary>
+        Public Property blnIsEditTask() As Boolean
+            Get
+                Return _isDirty
+            End Get
+            Set(ByVal value As Boolean)
+                _isDirty = value
+            End Set
+        End Property
+
+        Public Property IsInputFromProgram As Object
+        Public Property SelectedDC As Dictionary(Of String, String)
+        Public Property SelectedWk As Dictionary(Of String, String)
+        Public Property CustomFields As String = String.Empty
+        Public Property Fields As New List(Of String)
+        Public Property FilterConditions As String = String.Empty
+        Public Property UnknownAccounts As Boolean
+        Public Property DisabledAccounts As Boolean
+        Public Property ExpiredAccounts As Boolean
+
         Private _accountsByServer As Dictionary(Of String, List(Of String))
 
         Private _selectionTree As System.Windows.Forms.TreeView
