@@ -284,7 +284,7 @@ Partial Public Class frmBRWizardForPermission
         MyBase.OnLoad(e)
     End Sub
 
-    Private Sub ShowFilterDialog(eventSender As Object, eventArgs As EventArgs)
+    Private Sub ShowFilterDialog(eventSender As Object, eventArgs As EventArgs) Handles btnFilter.Click
         Dim frmFilterWindow As New frmFilterUsers
         Dim intReturn As DialogResult
 
@@ -309,7 +309,7 @@ Partial Public Class frmBRWizardForPermission
         frmFilterWindow = Nothing
     End Sub
 
-    Private Sub ToggleCustomFieldsEnabled(sender As Object, e As EventArgs)
+    Private Sub ToggleCustomFieldsEnabled(sender As Object, e As EventArgs) Handles chkCustomFields.CheckedChanged
         If chkCustomFields.Checked = True Then
             btnCustomize.Enabled = True
         Else
@@ -317,7 +317,7 @@ Partial Public Class frmBRWizardForPermission
         End If
     End Sub
 
-    Private Sub ShowCustomFieldsDialog(sender As Object, e As EventArgs)
+    Private Sub ShowCustomFieldsDialog(sender As Object, e As EventArgs) Handles btnCustomize.Click
         Dim frmfields As New FieldSelectionForm
         If blnIsEditTask Then
             ' In edit mode the columns are rebuilt from the report key before the dialog opens,

@@ -78,7 +78,7 @@ Partial Public Class frmBRWizardForPermission
 
     End Sub
 
-    Private Sub HandleFolderCellContentClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
+    Private Sub HandleFolderCellContentClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles grdFolders.CellClick
         Dim strSharePath As String = ""
         Dim strDomain As String = ""
         Dim objRs As Object = Nothing
@@ -176,10 +176,10 @@ Partial Public Class frmBRWizardForPermission
         End Try
     End Sub
 
-    Private Sub HandleFolderCellLeave(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
+    Private Sub HandleFolderCellLeave(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles grdFolders.CellMouseLeave
         grdFolders.Cursor = Cursors.Default
     End Sub
-    Private Sub HandleFolderCellMouseMove(ByVal sender As Object, ByVal e As DataGridViewCellMouseEventArgs)
+    Private Sub HandleFolderCellMouseMove(ByVal sender As Object, ByVal e As DataGridViewCellMouseEventArgs) Handles grdFolders.CellMouseMove
         Try
             If e.RowIndex <> -1 Then
                 If e.ColumnIndex = 0 Then
@@ -216,7 +216,7 @@ Partial Public Class frmBRWizardForPermission
     ''' the Remove link handler never takes the placeholder with it. Errors here are swallowed
     ''' without logging.
     ''' </summary>
-    Private Sub HandleFolderSelectionChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub HandleFolderSelectionChanged(ByVal sender As Object, ByVal e As EventArgs) Handles grdFolders.SelectionChanged
         Dim blnFound As Boolean
         Dim i As DataGridViewRow
         Try
@@ -236,7 +236,7 @@ Partial Public Class frmBRWizardForPermission
     ''' A column 2 click removes that row. A column 0 click on the placeholder row opens the user
     ''' selection dialog.
     ''' </summary>
-    Private Sub HandleSelectedAccountCellContentClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
+    Private Sub HandleSelectedAccountCellContentClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles grdSelectedAccounts.CellClick
         Dim dlg As DialogResult = Nothing
         Dim intRow As Integer
         Dim strAccountName As String
@@ -291,10 +291,10 @@ Partial Public Class frmBRWizardForPermission
     End Sub
 
 
-    Private Sub HandleSelectedAccountCellLeave(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
+    Private Sub HandleSelectedAccountCellLeave(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles grdSelectedAccounts.CellMouseLeave
         grdSelectedAccounts.Cursor = Cursors.Default
     End Sub
-    Private Sub HandleSelectedAccountCellMouseMove(ByVal sender As Object, ByVal e As DataGridViewCellMouseEventArgs)
+    Private Sub HandleSelectedAccountCellMouseMove(ByVal sender As Object, ByVal e As DataGridViewCellMouseEventArgs) Handles grdSelectedAccounts.CellMouseMove
         Try
             If e.RowIndex <> -1 Then
                 If e.ColumnIndex = 0 Then
@@ -322,7 +322,7 @@ Partial Public Class frmBRWizardForPermission
     ''' A selection that includes the add-accounts placeholder row is cleared entirely. Errors are
     ''' swallowed without logging.
     ''' </summary>
-    Private Sub HandleSelectedAccountSelectionChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub HandleSelectedAccountSelectionChanged(ByVal sender As Object, ByVal e As EventArgs) Handles grdSelectedAccounts.SelectionChanged
         Dim blnFound As Boolean
         Dim i As DataGridViewRow
         Try

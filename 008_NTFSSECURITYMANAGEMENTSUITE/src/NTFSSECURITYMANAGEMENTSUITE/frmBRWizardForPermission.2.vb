@@ -161,6 +161,78 @@ Partial Public Class frmBRWizardForPermission
             _reportSelection.IsDialogCancelled = True
         End If
     End Sub
+
+    ''' <summary>
+    ''' Load, as the DAC and power-search copies of this wizard hold it: the report and enumeration
+    ''' databases are checked, the report list of the selection's category is filled, and the
+    ''' buttons become Back and Next on step 1.
+    ''' </summary>
+    Private Sub OnFormLoad(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+        Cursor.Current = Cursors.WaitCursor
+        tvwBuiltinReport.ImageList = My.Forms.MainForm.ImgListTvw
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+            NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckDb("Reports")
+            NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckDb("Enumerator")
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+            NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckSQLDBTables("Reports")
+            NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
+        End If
+        CurrentStep = 1
+        TotalSteps = 2
+        lblInfo.Text = "Step " & CurrentStep & " of " & TotalSteps
+        cmdOK.Text = "&Back"
+        cmdCancel.Text = "&Next"
+        cmdOK.Enabled = False
+        cmdCancel.Enabled = False
+        InitializeUsersListView()
+        InitializeServerTree(tvwSelected)
+        InitializeFolderListView(grdFolders, False)
+        fraReportSelection.Visible = True
+        fraReportSelection.BringToFront()
+        frUserListServerSelection.Visible = False
+        frShareListServerSelection.Visible = False
+        frSelectAccounts.Visible = False
+        frFolders.Visible = False
+        LoadReportCategory(_reportSelection.ReportCategory)
+        tvwBuiltinReport.ExpandAll()
+        tvwBuiltinReport.SelectedNode = tvwBuiltinReport.Nodes(0)
+        UpdateStepPrompts()
+        Cursor.Current = Cursors.Default
+    End Sub
+
+    ''' <summary>The category node and one node per report of the category (key, title, description).</summary>
+    Private Sub LoadReportCategory(ByVal category As String)
+        Dim index As Short
+        Dim objReports As New NTFSAuditorManager.Reports
+        Dim reportTitles As Object
+        Dim reportNode As TreeNode
+        Dim categoryNode As TreeNode = tvwBuiltinReport.Nodes.Add("", category, category, category)
+        objReports.GObj_DataHandler = NtfsSecurityReports.StartupModule.GObj_DataHandler
+        NtfsSecurityReports.StartupModule.GObj_DataHandler.GStr_Tab = "Reports-" & category
+        reportTitles = objReports.GetReportTitles
+        For index = 0 To UBound(reportTitles)
+            reportNode = categoryNode.Nodes.Add(Mid(reportTitles(index), InStr(reportTitles(index), ";") + 1), Mid(reportTitles(index), 1, InStr(reportTitles(index), ";") - 1), "Report", "Report")
+            reportNode.Tag = objReports.GetReportDescription(reportNode.Name)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Activated: opened from the action pane on the folder step with no folder listed yet, the
+    ''' input counts as given (as in the DAC copy).
+    ''' </summary>
+    Private Sub ValidateInputState(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Activated
+        If Not NtfsSecurityReports.ReportHelpers.IsInputAlreadyGiven And IsInputFromActionPane And Me.Visible Then
+            On Error Resume Next
+            If CurrentStep = 2 And grdFolders.Rows.Count = 0 Then
+                NtfsSecurityReports.ReportHelpers.IsInputAlreadyGiven = True
+            End If
+        End If
+    End Sub
+
+    ''' <summary>Closing clears the shared flag, so the next wizard starts without the input given.</summary>
+    Private Sub OnFormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        NtfsSecurityReports.ReportHelpers.IsInputAlreadyGiven = False
+    End Sub
     Private Sub InitializeServerTree(ByRef ThistreeView As TreeView)
         ThistreeView.Nodes.Clear()
         ' The node key equals its text, so later lookups by "shares" or "dc" find these roots.

@@ -189,7 +189,7 @@ ErrHandler:
         End If
     End Sub
 
-    Private Sub SelectAllFoldersChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub SelectAllFoldersChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkSelectAllFolders.CheckStateChanged
         ModifyListItemCheckStateBR(Me.grdFolders, (chkSelectAllFolders.CheckState = System.Windows.Forms.CheckState.Checked))
         ' Next stays enabled only while at least one folder is checked.
         cmdCancel.Enabled = IsAnySharedFolderSelectedInListviewBR(Me.grdFolders)

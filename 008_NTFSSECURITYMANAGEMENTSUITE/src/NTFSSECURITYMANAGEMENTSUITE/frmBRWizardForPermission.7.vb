@@ -553,7 +553,7 @@ Error_Handler:
         End Try
     End Sub
 
-    Private Sub OnProcessCancel(sender As System.Object, e As Pelvera.Windows.Application.UI.ProcessCancelEventArgs)
+    Private Sub OnProcessCancel(sender As System.Object, e As Pelvera.Windows.Application.UI.ProcessCancelEventArgs) Handles objStatusUpdater.ProcessCancel
         ' Only records the request; this handler stops nothing itself.
         _cancelRequested = True
     End Sub

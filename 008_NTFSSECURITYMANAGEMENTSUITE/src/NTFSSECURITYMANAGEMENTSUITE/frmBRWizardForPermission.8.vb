@@ -10,7 +10,7 @@ Partial Public Class frmBRWizardForPermission
     Inherits System.Windows.Forms.Form
 
 #Region "Progress Bar"
-    Private Sub HandleProcessStart(ByVal sender As Object, ByVal e As Pelvera.Windows.Application.UI.ProcessStartEventArgs)
+    Private Sub HandleProcessStart(ByVal sender As Object, ByVal e As Pelvera.Windows.Application.UI.ProcessStartEventArgs) Handles objStatusUpdater.ProcessStart
         objStatusUpdater.CanCancel = False
         objStatusUpdater.MarqueeStyle = True
         Dim CountRec As Integer = 0
