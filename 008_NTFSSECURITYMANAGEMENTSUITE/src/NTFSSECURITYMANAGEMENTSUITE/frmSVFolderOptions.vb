@@ -431,9 +431,9 @@ End Property
         If ApplyToAllCheckBox.Checked = True Then
 
             gSharedFolderInfo.ApplyToSharedFoldersListview = ApplyFoldersListView
-            frmApplyFolderOptions.gSharedFolderInfo = gSharedFolderInfo
-            frmApplyFolderOptions.ShowDialog()
-            frmApplyFolderOptions = Nothing
+            My.Forms.frmApplyFolderOptions.gSharedFolderInfo = gSharedFolderInfo
+            My.Forms.frmApplyFolderOptions.ShowDialog()
+            My.Forms.frmApplyFolderOptions = Nothing
         End If
     End Sub
 
