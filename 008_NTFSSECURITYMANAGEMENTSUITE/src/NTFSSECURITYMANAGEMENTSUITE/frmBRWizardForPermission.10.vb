@@ -119,7 +119,7 @@ Partial Public Class frmBRWizardForPermission
         End Try
     End Sub
 
-    Private Sub ResetClicked(eventSender As Object, eventArgs As EventArgs) Handles cmdReset.Click
+    Private Sub ResetClicked(eventSender As Object, eventArgs As EventArgs) Handles SearchButton.Click
         Try
             'Clears the grid containing the list of user/group accounts added
             If grdSelectedAccounts.Rows.Count > 0 Then grdSelectedAccounts.Rows.Clear()

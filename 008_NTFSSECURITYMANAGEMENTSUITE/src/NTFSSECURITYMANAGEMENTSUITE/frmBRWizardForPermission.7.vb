@@ -315,7 +315,7 @@ Partial Public Class frmBRWizardForPermission
     ''' <summary>
     ''' Adds Servers to the list of servers from AD
     ''' </summary>
-    Private Sub OnAddDomainClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAddDomain.Click
+    Private Sub OnAddDomainClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpButton.Click
         Try
             ' The tree is refilled only when domain enumeration reports success.
             If NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerateDomainsInForest() Then
@@ -326,7 +326,7 @@ Partial Public Class frmBRWizardForPermission
             Call WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmBRWizardForPermission", "cmdAddDomain_Click")
         End Try
     End Sub
-    Private Sub OnToolbarAddClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsAdd.Click
+    Private Sub OnToolbarAddClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolBar.Click
         Dim connectionSettings As String
         Dim LoadSubFolders As Boolean
         Try

@@ -212,7 +212,7 @@ Partial Public Class frmDACWizardForPermission
         End If
     End Sub
 
-    Private Sub EditProfileClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdEditAccountProf.Click
+    Private Sub EditProfileClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _cmdRetry.Click
         Dim strProfileName As String = String.Empty
         Dim strSelectedProfile As String = String.Empty
         Try
@@ -390,7 +390,7 @@ Partial Public Class frmDACWizardForPermission
 
     End Sub
 
-    Private Sub AddDomainClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAddDomain.Click
+    Private Sub AddDomainClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _cmdReset.Click
 
         Try
             If ADConnectionManager.EnumerateDomainsInForest() Then
@@ -402,7 +402,7 @@ Partial Public Class frmDACWizardForPermission
         End Try
     End Sub
 
-    Private Sub AddServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsAdd.Click
+    Private Sub AddServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolBarMain.Click
         Try
 
             Dim strServerName As String = ""

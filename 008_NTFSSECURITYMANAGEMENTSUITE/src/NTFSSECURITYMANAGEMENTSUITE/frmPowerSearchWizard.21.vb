@@ -109,7 +109,7 @@ Partial Public Class frmPowerSearchWizard
 
     End Sub
 
-    Private Sub BrowseAclAccounts(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdACLBrowse.Click
+    Private Sub BrowseAclAccounts(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonRemoveFolder.Click
 
         Dim c As DialogResult
         Dim frmCDL As New frmAccLoadDlg : c = New DialogResult
