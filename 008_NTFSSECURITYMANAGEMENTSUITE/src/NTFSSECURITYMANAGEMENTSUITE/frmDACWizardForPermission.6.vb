@@ -156,7 +156,7 @@ ErrHandler:
             AddSharedFolderRow(FolderGrid, strFullName, _sharedFoldersCollection, strComputer)
         End If
         txtFolderPath.Text = String.Empty
-        UpdatePathButtonStates()
+        UpdateShareButtonStates()
     End Sub
 
     ''' <summary>The Cancel button (cmdClose): the selection counts as cancelled and the wizard closes.</summary>
