@@ -83,10 +83,10 @@ Partial Public Class frmBRWizardForPermission
             blnStatus = NtfsSecurityReports.ReportHelpers.IsValidAccountNameForPermissionReport(AccountNameToBeCheck)
         End If
         If blnStatus = True Then
-            If NtfsSecurityReports.ReportHelpers.ListItemPresentBR(Me.lvwAccountList, AccountNameToBeCheck) = False Then
+            If NtfsSecurityReports.ReportHelpers.ListItemPresentBR(Me.grdSelectedAccounts, AccountNameToBeCheck) = False Then
                 ' The row stores the name lower-cased; the duplicate check above receives the
                 ' trimmed text as typed.
-                Me.lvwAccountList.Rows.Add(LCase(AccountNameToBeCheck))
+                Me.grdSelectedAccounts.Rows.Add(LCase(AccountNameToBeCheck))
                 ServerNameTextBox.Text = String.Empty
             Else
                 MessageBox.Show(mGlob.Quotes(AccountNameToBeCheck) & " already exists in the list.", NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -94,9 +94,9 @@ Partial Public Class frmBRWizardForPermission
         Else
             MessageBox.Show("Enter a valid account name in Domain Name\Account Name format.", NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
-        If lvwAccountList.Rows.Count > 0 Then
+        If grdSelectedAccounts.Rows.Count > 0 Then
             cmdRemoveAccntFromList.Enabled = True
-            lvwAccountList.Rows(0).Selected = False
+            grdSelectedAccounts.Rows(0).Selected = False
         Else
             cmdRemoveAccntFromList.Enabled = False
         End If
@@ -106,7 +106,7 @@ Partial Public Class frmBRWizardForPermission
 
         UpdateRemoveButtonState()
         ' cmdCancel is enabled only while at least one account is listed.
-        If (lvwAccountList.Rows.Count > 0) Then
+        If (grdSelectedAccounts.Rows.Count > 0) Then
             cmdCancel.Enabled = True
         Else
             cmdCancel.Enabled = False
@@ -114,7 +114,7 @@ Partial Public Class frmBRWizardForPermission
     End Sub
 
 
-    Private Sub ShowAccountNameTooltip(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAccountHelp.Click
+    Private Sub ShowAccountNameTooltip(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ApplyButton.Click
 
         ShowToolTip("Enter user or group account names for which you" & vbCrLf & _
                                         "would like to view permissions on files/folders. " & vbCrLf & vbCrLf & _
@@ -159,7 +159,7 @@ Partial Public Class frmBRWizardForPermission
         HelpToolTip.RemoveAll()
     End Sub
 
-    Private Sub OnCreateProfileClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBRClearAndCreate.Click
+    Private Sub OnCreateProfileClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BackButton.Click
         Try
             ' Any exception from creating a profile is discarded and nothing is logged.
             NtfsSecurityReports.ReportHelpers.CreateAccountProfile(PermissionComboBox)
@@ -180,7 +180,7 @@ Partial Public Class frmBRWizardForPermission
         End If
     End Sub
 
-    Private Sub OnEditProfileClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBREditAndSaveProfiles.Click
+    Private Sub OnEditProfileClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NextButton.Click
         Dim strSelectedProfile As String = String.Empty
         Dim strSelectedFilter As String = String.Empty
         Try
@@ -315,7 +315,7 @@ Partial Public Class frmBRWizardForPermission
     ''' <summary>
     ''' Adds Servers to the list of servers from AD
     ''' </summary>
-    Private Sub OnAddDomainClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAddDomain.Click
+    Private Sub OnAddDomainClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpButton.Click
         Try
             ' The tree is refilled only when domain enumeration reports success.
             If NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerateDomainsInForest() Then
@@ -326,7 +326,7 @@ Partial Public Class frmBRWizardForPermission
             Call WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmBRWizardForPermission", "cmdAddDomain_Click")
         End Try
     End Sub
-    Private Sub OnToolbarAddClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsAdd.Click
+    Private Sub OnToolbarAddClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolBar.Click
         Dim connectionSettings As String
         Dim LoadSubFolders As Boolean
         Try
@@ -522,7 +522,7 @@ Error_Handler:
     End Sub
 
 
-    Private Sub OnLoadAccountsDialogClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdLoadDomainAccounts.Click
+    Private Sub OnLoadAccountsDialogClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportButton.Click
         Dim objSelectDomainForm As New frmAccLoadDlg
         Dim Dresult As DialogResult
         Dresult = Nothing
@@ -553,7 +553,7 @@ Error_Handler:
         End Try
     End Sub
 
-    Private Sub OnProcessCancel(sender As System.Object, e As Pelvera.Windows.Application.UI.ProcessCancelEventArgs)
+    Private Sub OnProcessCancel(sender As System.Object, e As Pelvera.Windows.Application.UI.ProcessCancelEventArgs) Handles objStatusUpdater.ProcessCancel
         ' Only records the request; this handler stops nothing itself.
         _cancelRequested = True
     End Sub

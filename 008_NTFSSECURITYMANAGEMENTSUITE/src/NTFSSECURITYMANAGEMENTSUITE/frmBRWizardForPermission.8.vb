@@ -10,7 +10,7 @@ Partial Public Class frmBRWizardForPermission
     Inherits System.Windows.Forms.Form
 
 #Region "Progress Bar"
-    Private Sub HandleProcessStart(ByVal sender As Object, ByVal e As Pelvera.Windows.Application.UI.ProcessStartEventArgs)
+    Private Sub HandleProcessStart(ByVal sender As Object, ByVal e As Pelvera.Windows.Application.UI.ProcessStartEventArgs) Handles objStatusUpdater.ProcessStart
         objStatusUpdater.CanCancel = False
         objStatusUpdater.MarqueeStyle = True
         Dim CountRec As Integer = 0
@@ -23,16 +23,16 @@ Partial Public Class frmBRWizardForPermission
                     For Each strDCServer As String In SelectedDC.Keys
                         ' Both backends share the same "Enumerator" key; only the lookup differs,
                         ' local file name versus SQL database name.
-                        strDBName = IIf(ADConnectionManager.BackEndDatabase = LocalSystem, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))
+                        strDBName = IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))
                         AddDCAllAccountsListToListView(strDCServer, strDBName)
                     Next
                     For Each strWksServer As String In SelectedWk.Keys
-                        strDBName = IIf(ADConnectionManager.BackEndDatabase = LocalSystem, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))
+                        strDBName = IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))
                         AddAllWksAccountsListToListView(strWksServer, strDBName)
                     Next
 
                 Case "AddProfileShares"
-                    AddSharesFromProfile(lvSharesInformation, _shareDomains)
+                    AddSharesFromProfile(grdFolders, _shareDomains)
 
                 Case "CollectSelectedShares"
                     If IsNothing(_selectedShares) Then _selectedShares = New Collection
@@ -63,7 +63,7 @@ Partial Public Class frmBRWizardForPermission
                             strDefSer = de.Key
                             ' Each value list must hold at least two entries; a shorter list
                             ' throws, and the catch below ends the remaining adds.
-                            AddUserIfAbsent(lvAllAccounts, de.Key, vv.Item(0).ToString(), vv.Item(1).ToString())
+                            AddUserIfAbsent(grdSelectedAccounts, de.Key, vv.Item(0).ToString(), vv.Item(1).ToString())
                         Next
                     End If
 
@@ -124,15 +124,15 @@ Partial Public Class frmBRWizardForPermission
         Dim strQuery As String = String.Empty
         Dim dbConn As Object, RS As Object
         dbConn = Nothing : RS = Nothing
-        If ADConnectionManager.BackEndDatabase = LocalSystem Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' Server names are stored with a leading "\\", so server "FS01" matches the value
             ' "\\FS01".
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
-        ElseIf ADConnectionManager.BackEndDatabase = SingleSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & ADConnectionManager.GetSQLTablesName() & strDBName & "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
         End If
 
-        If ADConnectionManager.BackEndDatabase = LocalSystem Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             dbConn = CreateObject("ADODB.Connection")
             RS = CreateObject("ADODB.Recordset")
             If ReportHelpers.OpenConnection(dbConn, strDBName) = True Then
@@ -144,12 +144,12 @@ Partial Public Class frmBRWizardForPermission
                         ' Duplicates are matched on account name only, across every server loaded
                         ' so far, so the first server's row for a name wins and later ones are
                         ' skipped.
-                        If ReportHelpers.ListItemPresentBR(Me.lvAllAccounts, RS("Account Name").value.ToString) = False Then
-                            AddRowToGrid(Me.lvAllAccounts, RS("Account Name").value.ToString, RS("Account Type").value.ToString, RS("ServerName").value.ToString)
+                        If ReportHelpers.ListItemPresentBR(Me.grdSelectedAccounts, RS("Account Name").value.ToString) = False Then
+                            AddRowToGrid(Me.grdSelectedAccounts, RS("Account Name").value.ToString, RS("Account Type").value.ToString, RS("ServerName").value.ToString)
                             ' Assumes the new row is the last one in the grid; Control.Invoke
                             ' blocks until the UI thread has run, so the row exists by the time
                             ' this line runs.
-                            Me.lvAllAccounts.Rows(lvAllAccounts.Rows.Count - 1).Selected = True
+                            Me.grdSelectedAccounts.Rows(grdSelectedAccounts.Rows.Count - 1).Selected = True
                         End If
                         RS.MoveNext()
                     End While
@@ -158,15 +158,15 @@ Partial Public Class frmBRWizardForPermission
             ' On the local database this close runs even when the open failed; on SQL it runs only
             ' after a successful open.
             ReportHelpers.CloseConnection(dbConn)
-        ElseIf ADConnectionManager.BackEndDatabase = SingleSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If (ReportHelpers.OpenDBConnectionEx(dbConn, strDBName)) Then
                 If mGlob.OpenRecordsetEx(dbConn, RS, strQuery) = True Then
                     While Not RS.EOF
                         If _cancelRequested Then Exit While
 
-                        If ReportHelpers.ListItemPresentBR(Me.lvAllAccounts, RS("Account Name").value.ToString) = False Then
-                            AddRowToGrid(Me.lvAllAccounts, RS("Account Name").value.ToString, RS("Account Type").value.ToString, RS("ServerName").value.ToString)
-                            Me.lvAllAccounts.Rows(lvAllAccounts.Rows.Count - 1).Selected = True
+                        If ReportHelpers.ListItemPresentBR(Me.grdSelectedAccounts, RS("Account Name").value.ToString) = False Then
+                            AddRowToGrid(Me.grdSelectedAccounts, RS("Account Name").value.ToString, RS("Account Type").value.ToString, RS("ServerName").value.ToString)
+                            Me.grdSelectedAccounts.Rows(grdSelectedAccounts.Rows.Count - 1).Selected = True
                         End If
                         RS.MoveNext()
                     End While
@@ -175,6 +175,28 @@ Partial Public Class frmBRWizardForPermission
             End If
         End If
     End Sub
+
+    ''' <summary>
+    ''' One account row (name, type, server) waiting to be added to a grid; AddAccountRow adds it on
+    ''' the grid's own thread when AddRowToGrid runs on another.
+    ''' </summary>
+    Private Class AccountRow
+        Public AccountName As String
+        Public AccountDetail As String
+        Public AccountSid As String
+        Public Grid As DataGridView
+        Public RowIndex As Integer
+
+        Public Sub AddAccountRow()
+            RowIndex = Grid.Rows.Add
+            Grid.Rows(RowIndex).Cells(0).Value = AccountName
+            Grid.Rows(RowIndex).Cells(1).Value = AccountDetail
+            Grid.Rows(RowIndex).Cells(2).Value = "Remove"
+            Grid.Rows(RowIndex).Cells(2).Style.ForeColor = Color.Blue
+            Grid.Rows(RowIndex).Cells(2).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
+            Grid.Rows(RowIndex).Tag = AccountSid
+        End Sub
+    End Class
 
     'Load the DC or Domain Member Server Account to DC listview
     Private Sub AddRowToGrid(ByRef dgObject As DataGridView, ByVal strAccountName As String, ByVal strAccountType As String, ByVal strServerName As String)
@@ -214,37 +236,37 @@ Partial Public Class frmBRWizardForPermission
         Dim dbConn As Object, RS As Object
 
         dbConn = Nothing : RS = Nothing
-        If ADConnectionManager.BackEndDatabase = LocalSystem Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
-        ElseIf ADConnectionManager.BackEndDatabase = SingleSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
         End If
 
-        If ADConnectionManager.BackEndDatabase = LocalSystem Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             dbConn = CreateObject("ADODB.Connection")
             RS = CreateObject("ADODB.Recordset")
             If ReportHelpers.OpenConnection(dbConn, strDBName) = True Then
                 If ReportHelpers.OpenRecordSet(RS, strQuery, dbConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockBatchOptimistic) = True Then
                     While Not RS.EOF
                         If _cancelRequested Then Exit While
-                        If ReportHelpers.ListItemPresentBR(Me.lvAllAccounts, RS("Account Name").value.ToString) = False Then
-                            AddRowToGrid(Me.lvAllAccounts, RS("Account Name").value.ToString, RS("Account Type").value.ToString, RS("ServerName").value.ToString)
-                            Me.lvAllAccounts.Rows(lvAllAccounts.Rows.Count - 1).Selected = True
+                        If ReportHelpers.ListItemPresentBR(Me.grdSelectedAccounts, RS("Account Name").value.ToString) = False Then
+                            AddRowToGrid(Me.grdSelectedAccounts, RS("Account Name").value.ToString, RS("Account Type").value.ToString, RS("ServerName").value.ToString)
+                            Me.grdSelectedAccounts.Rows(grdSelectedAccounts.Rows.Count - 1).Selected = True
                         End If
                         RS.MoveNext()
                     End While
                 End If
             End If
             ReportHelpers.CloseConnection(dbConn)
-        ElseIf ADConnectionManager.BackEndDatabase = SingleSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If (ReportHelpers.OpenDBConnectionEx(dbConn, strDBName)) Then
                 If mGlob.OpenRecordsetEx(dbConn, RS, strQuery) = True Then
                     While Not RS.EOF
                         If _cancelRequested Then Exit While
 
-                        If ReportHelpers.ListItemPresentBR(Me.lvAllAccounts, RS("Account Name").value.ToString) = False Then
-                            AddRowToGrid(Me.lvAllAccounts, RS("Account Name").value.ToString, RS("Account Type").value.ToString, RS("ServerName").value.ToString)
-                            Me.lvAllAccounts.Rows(lvAllAccounts.Rows.Count - 1).Selected = True
+                        If ReportHelpers.ListItemPresentBR(Me.grdSelectedAccounts, RS("Account Name").value.ToString) = False Then
+                            AddRowToGrid(Me.grdSelectedAccounts, RS("Account Name").value.ToString, RS("Account Type").value.ToString, RS("ServerName").value.ToString)
+                            Me.grdSelectedAccounts.Rows(grdSelectedAccounts.Rows.Count - 1).Selected = True
                         End If
                         RS.MoveNext()
                     End While

@@ -51,6 +51,9 @@ Partial Public Class frmPowerSearchWizard
 
     Private WithEvents mobjProcessingDialog As NtfsSecurityReports.ProgressDialogController
 
+    ''' <summary>
+    ''' "DACL", "SACL" and "ACL" pick the step texts and step checks. Any other value gets neither.
+    ''' </summary>
     Public Property ACEOption() As String
         Get
             Return _selectedDomain
@@ -168,6 +171,9 @@ Partial Public Class frmPowerSearchWizard
         End Set
     End Property
 
+    ''' <summary>
+    ''' This switches the step 4 name check between "required" and "must be new".
+    ''' </summary>
     Public Property IsSearchLoaded() As Boolean
         Get
             Return _hasServers
@@ -385,7 +391,7 @@ Partial Public Class frmPowerSearchWizard
             ' Colons in the time part become dots, so the name never contains a colon.
             ' CStr(TimeOfDay) follows the current culture, so a time shown as "2:05:09 PM" becomes
             ' "2.05.09 PM" after the date.
-            TempReportName = Format(Today, "yyyy-MM-dd") & " " & Replace(CStr(TimeOfDay), ":", ".")
+            TempReportName = Microsoft.VisualBasic.Format(Today, "yyyy-MM-dd") & " " & Replace(CStr(TimeOfDay), ":", ".")
             ' The OK and Cancel buttons are reused as Back and Next, and both start disabled on
             ' the first step.
             cmdOK.Text = "&Back"

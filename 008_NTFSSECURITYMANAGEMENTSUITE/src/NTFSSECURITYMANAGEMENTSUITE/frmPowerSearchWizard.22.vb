@@ -49,11 +49,11 @@ Partial Public Class frmPowerSearchWizard
                 ' rows directly.
                 mySharedFolderInfo.SharedFoldersListCollection = _selectedShares
                 mySharedFolderInfo.SourceSharedFoldersDataGridView = GridFolderList
-                frmFolderOptions.gSharedFolderInfo = mySharedFolderInfo
+                My.Forms.frmFolderOptions.gSharedFolderInfo = mySharedFolderInfo
                 ' The info object is placed on the default form instance before the dialog opens.
                 ' Clearing that instance afterwards makes the next use start from a fresh form.
-                frmFolderOptions.ShowDialog()
-                frmFolderOptions = Nothing
+                My.Forms.frmFolderOptions.ShowDialog()
+                My.Forms.frmFolderOptions = Nothing
             ElseIf e.ColumnIndex = 4 Then
                 'Remove
                 If e.RowIndex = 0 Then Exit Sub
@@ -251,7 +251,7 @@ Partial Public Class frmPowerSearchWizard
         End Try
     End Sub
 
-    Private Sub HandleEnterKeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextAccountName.KeyDown
+    Private Sub HandleEnterKeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextSearchFilter.KeyDown
         ' Pressing Enter in the account box acts like the add action, with ButtonLoadProfile
         ' passed as the sender.
         If e.KeyValue = Keys.Enter Then
