@@ -42,7 +42,7 @@ Partial Public Class DataHandler
     End Function
 
     ''' <summary>Creates the SQL Server database; False when it cannot be made.</summary>
-    Private Function CreateSQLDatabase(ByVal strDbName As String) As Boolean
+    Public Function CreateSQLDatabase(ByVal strDbName As String) As Boolean
         Dim objSqlConnection As New SqlConnection
         Try
             If Not mGlob.OpenSQLConnection(objSqlConnection, "Master") Then Return False
@@ -111,7 +111,7 @@ Partial Public Class DataHandler
     End Sub
 
     ''' <summary>Widens [Host Name] of the saved filters and views to nvarchar(255), as the Access upgrade does.</summary>
-    Private Sub AlterFilterTable(ByVal objConnection As Object, ByVal strResName As String)
+    Public Sub AlterFilterTable(ByVal objConnection As Object, ByVal strResName As String)
         Dim strPrefix As String = ADConnectionManager.GetSQLTablesName() & strResName
         Try
             If IsTableExist(objConnection, strPrefix & "tblFilter") Then objConnection.Execute("ALTER TABLE [" & strPrefix & "tblFilter] ALTER COLUMN [Host Name] nvarchar(255)")

@@ -332,7 +332,7 @@ ErrorMessage:
     End Sub
 
     ''' <summary>Makes sure the criteria tables the relabelling after it updates are in the file.</summary>
-    Private Sub UpgradeCriteriaTable(ByVal strDataBasePath As String)
+    Public Sub UpgradeCriteriaTable(ByVal strDataBasePath As String)
         Dim lConnection As Object = Nothing
         Try
             If Not mGlob.OpenConnection(lConnection, strDataBasePath) Then Exit Sub
