@@ -258,7 +258,7 @@ Partial Public Class DataHandler
 				
 				' This part only runs during the one-time migration. If it ran on every start, the
 				' criteria rewrite would repeat for no purpose.
-				UpdGeneralCols(sFile)
+				Call New NTFSAuditorManager.DataHandler().UpgradeCriteriaTable(sFile)
 				' Stored criteria text is rewritten from the old "ex:" wording to the "e.g."
 				' wording. Only rows that hold exactly the old string are touched, so rows that
 				' are already converted stay as they are.

@@ -220,13 +220,13 @@ Partial Public Class DataHandler
                 ' prefix. Keep that order when adding steps.
                 If bIsCreated = True Then
 
-                    CopyDomainScanOptionTable(stPassword, "[" & temp & "tblDomScanOption]", "[" & temp & "tblDomainScanOption]", temp)
-                    CopyDomainSummaryHostsTable(stPassword, "[" & temp & "tblDomSummaryHostsList]", "[" & temp & "tblDomainSummaryHostsList]", temp)
+                    MoveDomainScanSettingsToNewTable(stPassword, "[" & temp & "tblDomScanOption]", "[" & temp & "tblDomainScanOption]", temp)
+                    MoveDomainScanHostsListToNewTableSQL(stPassword, "[" & temp & "tblDomSummaryHostsList]", "[" & temp & "tblDomainSummaryHostsList]", temp)
                     ' The same tblScheduleMast source is copied into both the report and the
                     ' manager schedule tables.
-                    CopyTable(stPassword, "[" & temp & "tblScheduleMast]", "[" & temp & "tblScheduledReports]", temp)
-                    CopyTable(stPassword, "[" & temp & "tblScheduleMast]", "[" & temp & "tblManagerScheduledReports]", temp)
-                    DeleteTable(stPassword, temp)
+                    MoveScheduledReportsToNewTableSQL(stPassword, "[" & temp & "tblScheduleMast]", "[" & temp & "tblScheduledReports]", temp)
+                    MoveScheduledReportsToNewTableSQL(stPassword, "[" & temp & "tblScheduleMast]", "[" & temp & "tblManagerScheduledReports]", temp)
+                    AddDateTimeColumns(stPassword, temp)
                     ' This rewrites the older "ex:" wording of the two stock criteria to "e.g." so
                     ' stored rows match the newer text. Only rows holding the exact old strings
                     ' change.

@@ -45,7 +45,7 @@ Partial Public Class DataHandler
             str_DBName = SQLDbName(AStr_Resource)
             ' The existence check comes before any connection is opened. Its result picks between
             ' the "existing database" branch and the "create database" branch.
-            bln_report = SQLGlobals.SQLHelper.CheckSQLExistence(str_DBName)
+            bln_report = mGlob.CheckSQLdbExistence(str_DBName)
 
             Select Case AStr_Resource
                 ' Only these seven names receive any work when the database already exists. For
@@ -62,7 +62,7 @@ Partial Public Class DataHandler
                         ' Missing columns are added using the database name, not the open
                         ' connection. This runs for all seven names, including DomainList and
                         ' ServerList, which get nothing else on this path.
-                        AddColumnToTable(str_DBName, AStr_Resource)
+                        CheckNewTablesSQL(str_DBName, AStr_Resource)
                         Select Case AStr_Resource
                             ' DomainList and ServerList do not match this inner case. They fall
                             ' through with bln_report still True, skip creation, and reach the
@@ -73,7 +73,7 @@ Partial Public Class DataHandler
                                     ' This is the same module-level table step that a newly
                                     ' created schedule/filter database runs during its full build.
                                     ' Here it is the only table work done on an existing database.
-                                    CreateModuleLevelTables(ado_Connection)
+                                    RegisterPrimaryKeys(ado_Connection)
                                     ' This connection must be closed here before leaving. The
                                     ' cleanup after the Try and the Catch both close only
                                     ' ado_Connection1, never ado_Connection.
@@ -90,7 +90,7 @@ Partial Public Class DataHandler
             If Not bln_report Then
                 ' If CreateSQLDatabase returns False, the flag stays True. No tables are created
                 ' and the method returns False, with no separate error logged here.
-                If (SQLGlobals.SQLHelper.CreateSQLDatabase(str_DBName)) Then
+                If (New NTFSAuditorManager.DataHandler().CreateSQLDatabase(str_DBName)) Then
                     bln_NewDBCreated = False
                 End If
             End If
@@ -159,7 +159,7 @@ Partial Public Class DataHandler
                             ado_Connection1.Execute("Create Table  [tblFolderPermReportLevelOptions] ([TaskName] nvarchar(255), ReportID nvarchar(50), [Hide Identical Permissions] nvarchar(3),[Include Membership] nvarchar(3),[Include SID] nvarchar(3))", , 128S)
                             ado_Connection1.Execute("Create Table   [tblReportHostInputSettings] ([Domain Name] nvarchar(255), [TaskName] nvarchar(255), [Report Name] nvarchar(55), [Host Input Option] Integer, [Profile Name] nvarchar(150), [Profile Type] Integer)", , 128S)
                             'ModuleLevelName Code
-                            CreateModuleLevelTables(ado_Connection1)
+                            RegisterPrimaryKeys(ado_Connection1)
                             'ModuleMainLevelName code
                             ado_Connection1.Execute("Create Table  [tblPrimaryKeyList] ([Report Name] nvarchar(255),[Report Category] nvarchar(255),[Key1] nvarchar(255),[Key2] nvarchar(255),[Key3] nvarchar(255),[Key4] nvarchar(255),[Key5] nvarchar(255),[Key6] nvarchar(255),[Key7] nvarchar(255))", , 128S)
                             ado_Connection1.Execute("Create Table  [tblArchiveList] ([ArchiveName] nvarchar(255),[ReportName] nvarchar(255),[ServerReportName] nvarchar(255),[ExportPath] nvarchar(255),[ReportCategory] nvarchar(255),[ArchivedDate] nvarchar(255),[ArchivedTime] nvarchar(255))", , 128S)

@@ -44,7 +44,7 @@ Partial Public Class DataHandler
             If Not String.IsNullOrEmpty(strSQLDBName) Then
                 ' True here means the database is already present. It decides both whether
                 ' ModifyingExistingDB runs and whether CreateSQLDatabase runs.
-                bCheckSheduleSQLDB = DBManager.SQLServerDB.CheckSQLExistence(strSQLDBName)
+                bCheckSheduleSQLDB = mGlob.CheckSQLdbExistence(strSQLDBName)
             Else
                 Return bCheckSheduleSQLDB
             End If
@@ -55,14 +55,14 @@ Partial Public Class DataHandler
                         ' Open Database Connection
                         If Not OpenDBConnectionEx(objJetEx, strSQLDBName) Then Return bCheckSheduleSQLDB
                         ' Reached only when the database existed and the open succeeded.
-                        ModifyingExistingDB(strSQLDBName, AStr_Resource, strTimeStampedName)
+                        CheckScheduleNewTablesSQL(strSQLDBName, AStr_Resource, strTimeStampedName)
                         Select Case AStr_Resource
                             ' DomainList and ServerList are not in this list. After
                             ' ModifyingExistingDB they fall through to the reset below and
                             ' return False, while these five return True here.
                             Case "Filter", "CustomView", "CustomReport", "Favorites", "Schedule"
                                 If bCheckSheduleSQLDB Then
-                                    Call CloseObject(objJetEx)
+                                    Call RegisterPrimaryKeys(objJetEx)
                                     objJetEx.Close()
                                     objJetEx = Nothing
                                     ' These five resources stop here with True and never reach
@@ -79,7 +79,7 @@ Partial Public Class DataHandler
             'Create Database
             If bCheckSheduleSQLDB = False Then
                 ' The database is created only when the existence check found none.
-                If DBManager.SQLServerDB.CreateSQLDatabase(strSQLDBName) Then
+                If New NTFSAuditorManager.DataHandler().CreateSQLDatabase(strSQLDBName) Then
                     ' The implicit result is overwritten two lines below. The outcome of
                     ' CreateSQLDatabase therefore neither changes the return value nor stops
                     ' the table-creation step.
@@ -394,7 +394,7 @@ Partial Public Class DataHandler
                             ' create statement below.
                             If FieldExists(GObj_DbCon, strTimeStampedName & "tblManagerSelectedApplyRules") Then
                                 '' to check the column is existed or not.
-                                If Not CheckColumnNameExistsInSQLTable(strTimeStampedName, "tblManagerSelectedApplyRules", "[ExportPermissions]") Then
+                                If Not SQLFieldExists(strSQLDBName, "[" & strTimeStampedName & "tblManagerSelectedApplyRules]", "[ExportPermissions]") Then
                                     ' Calls on an Object are late-bound and matched without
                                     ' regard to case, so execute reaches the same Execute
                                     ' method as the other calls.

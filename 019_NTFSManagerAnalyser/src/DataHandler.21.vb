@@ -227,25 +227,25 @@ Partial Public Class DataHandler
                     ' with the older table names.
                     If bolAddDateTimeCols = True Then
 
-                        ChangeDomainColumnOption(DestFile, "tblDomScanOption", "tblDomainScanOption", "")
-                        ChangeDomainHostColumnOption(DestFile, "tblDomSummaryHostsList", "tblDomainSummaryHostsList", "")
+                        MoveDomainScanSettingsToNewTable(DestFile, "tblDomScanOption", "tblDomainScanOption", "")
+                        MoveDomainScanHostsListToNewTableSQL(DestFile, "tblDomSummaryHostsList", "tblDomainSummaryHostsList", "")
 
                         ' Both calls pass the same older tblScheduleMast, each paired with a
                         ' different new report table.
-                        ChangeReportNameOption(DestFile, "tblScheduleMast", "tblScheduledReports", "")
-                        ChangeReportNameOption(DestFile, "tblScheduleMast", "tblManagerScheduledReports", "")
+                        MoveScheduledReportsToNewTableSQL(DestFile, "tblScheduleMast", "tblScheduledReports", "")
+                        MoveScheduledReportsToNewTableSQL(DestFile, "tblScheduleMast", "tblManagerScheduledReports", "")
 
 
                         ' Runs only together with the migration above, that is, on the call that
                         ' creates one of the three scheduler tables.
                         AddDateTimeColumns(DestFile, "")
                         'Ticker ID: 35542 - DC and SB entries are changed as OS type and Server type in the criteria2 table
-                        Conn.Execute("Update tblcriteria1 set criteria1 = " & SqlText.Formatter.Quotes("OS type (e.g. Windows 2000 Server)") & " where criteria1 = " & SqlText.Formatter.Quotes("OS type (ex: Windows 2000 Server)"), , 128S)
+                        Conn.Execute("Update tblcriteria1 set criteria1 = " & Quotes("OS type (e.g. Windows 2000 Server)") & " where criteria1 = " & Quotes("OS type (ex: Windows 2000 Server)"), , 128S)
                         ' This and the previous update replace the stored criteria text that uses
                         ' the "ex:" wording with the "e.g." wording. Rows that already hold the
                         ' new wording match neither WHERE clause, so running them again changes
                         ' nothing.
-                        Conn.Execute("update tblcriteria1 set criteria1 = " & SqlText.Formatter.Quotes("Server type (e.g. Domain Controller, Member Server)") & " where criteria1 = " & SqlText.Formatter.Quotes("Server type (ex: Domain Controller, Member Server)"), , 128S)
+                        Conn.Execute("update tblcriteria1 set criteria1 = " & Quotes("Server type (e.g. Domain Controller, Member Server)") & " where criteria1 = " & Quotes("Server type (ex: Domain Controller, Member Server)"), , 128S)
 
                     Else
                         'to handle issue:118

@@ -54,7 +54,7 @@ Partial Public Class DataHandler
             ' The return value starts as the database-existence result. The early path below
             ' reuses it as a flag, and it is only overwritten with False just before the creation
             ' step.
-            CheckSQLDBTables = mGlob.CheckSQLExistence(lStr_TableSplitName)
+            CheckSQLDBTables = mGlob.CheckSQLdbExistence(lStr_TableSplitName)
             lstr_TableName = GetTableResName(AStr_Resource)
 
             ' Only these seven resources get the path for an already existing database. Every
@@ -81,7 +81,7 @@ Partial Public Class DataHandler
                             ' MakeTablesWithResource runs for all seven resources whose tables
                             ' already exist, DomainList and ServerList included. For the other
                             ' five it runs before AlterTableColumns.
-                            MakeTablesWithResource(lStr_TableSplitName, AStr_Resource)
+                            CheckNewTablesSQL(lStr_TableSplitName, AStr_Resource)
                             ' DomainList and ServerList are left out of this exit. They continue
                             ' to the creation step, where the same IsTableExists check is made
                             ' again on a second connection, and they return False.
@@ -92,7 +92,7 @@ Partial Public Class DataHandler
                                         ' AlterTableColumns is also called part way through a
                                         ' fresh Filter-group build, so an existing database and a
                                         ' new one receive the same column adjustments.
-                                        Call AlterTableColumns(lObj_ADOCn, lstr_TableName)
+                                        Call New NTFSAuditorManager.DataHandler().AlterFilterTable(lObj_ADOCn, lstr_TableName)
                                         ' lObj_ADOCn is closed here because neither the Catch
                                         ' block nor the final CloseDBConnectionEx touches it, and
                                         ' Exit Function skips the final close anyway.
@@ -114,7 +114,7 @@ Partial Public Class DataHandler
             ' it. A resource that matches no Case still gets its database created.
             If CheckSQLDBTables = False Then
                 'If the database not exists then create the db
-                If objCommon.CreateSQLDatabase(lStr_TableSplitName) Then
+                If New NTFSAuditorManager.DataHandler().CreateSQLDatabase(lStr_TableSplitName) Then
                     bOK = False
                 End If
             End If
@@ -237,7 +237,7 @@ Partial Public Class DataHandler
                             ' tblConfigSettings, tblScheduledReports and the Manager tables are
                             ' created. Whatever it adjusts has to be among the earlier tables, and
                             ' moving this call up or down changes what exists when it runs.
-                            Call AlterTableColumns(lObj_DBCommand, lstr_TableName)
+                            Call New NTFSAuditorManager.DataHandler().AlterFilterTable(lObj_DBCommand, lstr_TableName)
                             ' [Email Address] nvarchar(255) field added in the Table - 3.2.0
                             lObj_DBCommand.Execute("Create Table  [" & lstr_TableName & "tblConfigSettings] ([Server Name] nvarchar(255),[Email Address] nvarchar(255))", , adExecuteNoRecords)
 
@@ -434,7 +434,7 @@ Partial Public Class DataHandler
                         ' build it finds tblDCAllAccounts and does nothing. An Enumerator database
                         ' that has the other tables but lacks this one gets it added here. Unlike
                         ' IsTableExists, CheckExistence is given the full table name.
-                        If Not CheckExistence(lObj_DBCommand, lstr_TableName & "tblDCAllAccounts") Then
+                        If Not FieldExists(lObj_DBCommand, lstr_TableName & "tblDCAllAccounts") Then
                             ' This definition has to stay identical to the tblDCAllAccounts
                             ' statement in the block above, so both routes produce the same table.
                             lObj_DBCommand.Execute("Create Table  [" & lstr_TableName & "tblDCAllAccounts] ([DomainName] nvarchar(255),[ServerName] nvarchar(255), [Account Name] nvarchar(max), [Account Type] nvarchar(25),[Account SID] nvarchar(255))", , adExecuteNoRecords)

@@ -29,7 +29,7 @@ Partial Public Class DataHandler
                 ' The Jet 4.0 OLE DB provider is only a 32-bit component, so this open works only
                 ' in a 32-bit process.
                 AConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & AStr_dbName)
-                tblCreateSql(AStr_dbName, AStr_Resource)
+                CreateOrUpdateTable(AStr_dbName, AStr_Resource)
                 ' DomainList and ServerList reach Case Else and always jump to CreateFile, even
                 ' when the file was found. Only the five names in the first case can return early
                 ' from here.
@@ -46,7 +46,7 @@ Partial Public Class DataHandler
                 End Select
                 ' With the handler in place, an error from either close call goes on to the next
                 ' line, so the early return still happens.
-                CloseConnectionIfOpen(AConnection)
+                RegisterPrimaryKeys(AConnection)
                 AConnection.Close()
                 AConnection = Nothing
                 Return lFlag1
@@ -217,7 +217,7 @@ CreateFile:
 
                 ' CloseConnectionIfOpen gets the connection before the archive tables are made.
                 ' The statements that follow still go through the same AConnection.
-                CloseConnectionIfOpen(AConnection)
+                RegisterPrimaryKeys(AConnection)
                 ' This tblPrimaryKeyList has Key1 to Key7, while the Archive resource creates it
                 ' with Key1 to Key10. Code that reads the keys has to match the layout of the file
                 ' it opened.
@@ -226,7 +226,7 @@ CreateFile:
                                            "[Key4] Text(255),[Key5] Text(255),[Key6] Text(255),[Key7] Text(255))", , 128)
                 ' Called once tblPrimaryKeyList exists and before tblArchiveList is made. In the
                 ' Archive case the same call comes last, after all three archive tables.
-                CopyArchiveTableKeys(AConnection)
+                CheckArchiveTable(AConnection)
                 AConnection.execute("Create table [tblArchiveList] ([ArchiveName] Text(255)," & _
                               "[ReportName] Text(255),[ServerReportName] Text(255),[ExportPath] Text(255)," & _
                               "[ReportCategory] Text(255),[ArchivedDate] Text(255),[ArchivedTime] Text(255))", , 128)
@@ -458,7 +458,7 @@ CreateFile:
                 AConnection.execute("Create table [tblArchiveHistory] ([Archive Name] Text(255)," & _
                 "[ServerReportName] Text(255),[ExportPath] Text(255),[ReportName] Text(255),[ReportCategory] Text(255)" & _
                 ",[Exported Date] text(255),[Source Name] text(255))", , 128)
-                CopyArchiveTableKeys(AConnection)
+                CheckArchiveTable(AConnection)
             ' Power Search reuses the Manager and RevokeManager task tables. Its
             ' tblFolderPermReportLevelOptions has Include Files and Show Exact Permissions in
             ' place of Include Membership and Include SID.

@@ -56,4 +56,22 @@ L0:
         objConn.execute("Create table [tblArchiveHistory] ([ArchiveName] Text(255),[ServerReportName] Text(255),[ExportPath] Text(255),[ReportName] Text(255),[ReportCategory] Text(255))", , 128S)
     End Sub
 
+    ''' <summary>
+    ''' The step after the old-table moves of the SQL Server upgrade (the auditor's UpgradeCriteriaTable
+    ''' on the Access side): makes sure the prefixed criteria tables the relabelling after it updates
+    ''' are in the database.
+    ''' </summary>
+    Private Sub AddDateTimeColumns(ByVal strDBName As String, ByVal strPrefix As String)
+        Dim objConn As Object = Nothing
+        Try
+            If Not mGlob.OpenDBConnectionEx(objConn, strDBName) Then Exit Sub
+            If Not FieldExists(objConn, strPrefix & "tblCriteria1") Then objConn.Execute("Create table [" & strPrefix & "tblCriteria1] (TaskName nvarchar(255), ReportID nvarchar(50), [Criteria1] nvarchar (255))", , 128)
+            If Not FieldExists(objConn, strPrefix & "tblCriteria2") Then objConn.Execute("Create table [" & strPrefix & "tblCriteria2] (TaskName nvarchar(255), ReportID nvarchar(50), [Criteria2] nvarchar (255))", , 128)
+        Catch ex As Exception
+            mGlob.WriteToLog(Err.Number, ex.Message, MODULE_NAME, "AddDateTimeColumns")
+        Finally
+            mGlob.CloseDBConnectionEx(objConn)
+        End Try
+    End Sub
+
 End Class
