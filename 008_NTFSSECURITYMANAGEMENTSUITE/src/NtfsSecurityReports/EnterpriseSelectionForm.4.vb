@@ -266,7 +266,7 @@ Partial Friend Class EnterpriseSelectionForm
                         ' Permissions reports that are neither domain nor search reports get no
                         ' server preselection here.
                         If Not gobjReportInfo.IsPermissionsReport Then
-                            LoadSelectedServers(tvwEnterprise, ReportName, gobjReportInfo.IsStandardReport)
+                            LoadScheduleNodes(tvwEnterprise, ReportName, gobjReportInfo.IsStandardReport)
                         End If
                     End If
                 End If

@@ -63,7 +63,7 @@ Partial Friend Class frmEnterpriseWithShares
                     MainForm.msg.Text = "Loading selected servers..."
 
                     If (Not gobjReportInfo.IsPermissionsReport) Then
-                        FillTreeWithServersCustomWindowsVista(tvwEnterprise, strReportName, gobjReportInfo.IsStandardReport)
+                        ApplyHostCheckStates(tvwEnterprise, strReportName, gobjReportInfo.IsStandardReport)
                     End If
 
 

@@ -291,8 +291,8 @@ Err_Load:
                 .MnuPopupFilter.Enabled = False
                 .MnuPopupSep3.Visible = False
 
-                .MainToolStrip.Items("tsbmnuAddForest").Visible = True
-                .MainToolStrip.Items("tsbmnuChangeForest").Visible = True
+                .tbAction.Items("tsbmnuAddForest").Visible = True
+                .tbAction.Items("tsbmnuChangeForest").Visible = True
                 '***************************
                 '*        Customize        *
                 '***************************
@@ -319,9 +319,9 @@ Err_Load:
                 .MnuPopupRefresh.Enabled = lblnIsGrid
             ElseIf .ActiveMdiChild.Name = "frmEnterprise" Then
                 'if ad connection manager is forest then show the add forest and change forest menus
-                If ADConnectionManager.EnumerationMode = ADConnectionManager.ConnectionMode.Forest Then
-                    .MainToolStrip.Items("tsbmnuAddForest").Visible = True
-                    .MainToolStrip.Items("tsbmnuChangeForest").Visible = True
+                If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
+                    .tbAction.Items("tsbmnuAddForest").Visible = True
+                    .tbAction.Items("tsbmnuChangeForest").Visible = True
                     '***************************
                     '*        Customize        *
                     '***************************

@@ -451,8 +451,8 @@ Namespace NtfsSecurityReports
         End Sub
 
         ''' <summary>
-        ''' Returns at most one entry. Key 0 holds the first node under "dc" in tvwSelected when mct
-        ''' is checked. Key 1 holds the profile text when mcs is checked and a profile other than
+        ''' Returns at most one entry. Key 0 holds the first node under "dc" in tvwSelected when DomainsRadioButton
+        ''' is checked. Key 1 holds the profile text when ProfileRadioButton is checked and a profile other than
         ''' the placeholder is selected. If the "dc" node has no child or is missing, the exception
         ''' is logged and an empty dictionary is returned.
         ''' </summary>
@@ -461,18 +461,18 @@ Namespace NtfsSecurityReports
             Dim dctSearchItems As New Dictionary(Of Integer, String)
             Try
 
-                If objfrmUserSel.mct.Checked = True Then
+                If objfrmUserSel.DomainsRadioButton.Checked = True Then
 
                     Dim SearchDC As String = String.Empty
                     SearchDC = objfrmUserSel.tvwSelected.Nodes.Item("dc").FirstNode.Text
 
                     dctSearchItems.Add(0, SearchDC)
 
-                ElseIf objfrmUserSel.mcs.Checked = True Then
+                ElseIf objfrmUserSel.ProfileRadioButton.Checked = True Then
                     ' The placeholder test reads SelectedItem, but the stored value is the combo's
                     ' Text.
-                    If objfrmUserSel.yIGoEZ.SelectedItem.ToString() <> "--Select a Profile--" Then
-                        dctSearchItems.Add(1, objfrmUserSel.yIGoEZ.Text)
+                    If objfrmUserSel.ProfileComboBox.SelectedItem.ToString() <> "--Select a Profile--" Then
+                        dctSearchItems.Add(1, objfrmUserSel.ProfileComboBox.Text)
                     End If
                 End If
 

@@ -707,7 +707,7 @@ ErrHandler:
                         ReportHelpers.MakeBold(vbCrLf, SummaryTextBox)
                         ReportHelpers.MakeBold("Removed Security Principals:" & vbCrLf, SummaryTextBox)
                         For Each strList As String In lstSharedFolderList
-                            Call ReportHelpers.GetRevokedShareAccountforSchedule(Node, strList, lstRemovedAccountList)
+                            Call ReportHelpers.GetRevokedShareAccount(Node.Name, strList, lstRemovedAccountList)
                             ' The count restarts for each folder, and "Nil" is printed when a
                             ' folder has no removed accounts.
                             iCount = 1
