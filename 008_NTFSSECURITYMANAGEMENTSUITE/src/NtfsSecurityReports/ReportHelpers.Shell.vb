@@ -188,5 +188,45 @@ Partial Module ReportHelpers
         End Try
     End Sub
 
+
+    ''' <summary>
+    ''' A new task's name: not empty, none of the characters a task name cannot hold, and no
+    ''' task of that name in the Task Scheduler yet (each failure is told to the user).
+    ''' </summary>
+    Public Function IsTaskNameValid(ByVal strTaskName As String, ByVal strMode As String) As Boolean
+        If ISEmpty(Trim(strTaskName)) Then
+            MsgBox("Enter a task name.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
+            Return False
+        End If
+        If strTaskName.IndexOfAny("\/:*?""<>|".ToCharArray()) >= 0 Then
+            MsgBox("A task name cannot contain any of the following characters: \ / : * ? "" < > |", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
+            Return False
+        End If
+        If strMode = "Create" AndAlso New PelveraTaskScheduler.ScheduleTaskSettings().IsTaskExists(Trim(strTaskName)) Then
+            MsgBox("A task with the name " & Quotes(Trim(strTaskName)) & " already exists.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
+            Return False
+        End If
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' The day of a monthly task must exist in every selected month (months given by name, e.g.
+    ''' "Jan, Feb"); otherwise the user is told and the day is set to the nearest valid one.
+    ''' </summary>
+    Public Function ValidDayofMonth(ByVal strMonths As String, ByRef intDay As Short) As Boolean
+        Dim intMaxDay As Short = 31
+        For intMonth As Integer = 1 To 12
+            If InStr(1, strMonths & "", MonthName(intMonth, True), CompareMethod.Text) > 0 Then
+                intMaxDay = Math.Min(intMaxDay, CShort(Date.DaysInMonth(2000, intMonth)))
+            End If
+        Next
+        If intDay < 1 Or intDay > intMaxDay Then
+            MsgBox("The day must be between 1 and " & intMaxDay & " for the selected months.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
+            intDay = IIf(intDay < 1, 1, intMaxDay)
+            Return False
+        End If
+        Return True
+    End Function
+
 End Module
 End Namespace

@@ -200,7 +200,7 @@ Partial Friend Class RevokePermissionWizard
                 dtpStartTime.Enabled = False
                 cmdAdvanced.Enabled = False
         End Select
-        jln()
+        ShowScheduleFrame()
     End Sub
 
     Private Function ValidateInput(ByVal taskName As String, ByVal mode As String) As Boolean

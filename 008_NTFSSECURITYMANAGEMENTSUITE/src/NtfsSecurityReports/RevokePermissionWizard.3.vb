@@ -13,7 +13,7 @@ Partial Class RevokePermissionWizard
         '*  Purpose          : This procedure gets executed on clicking Cancel button
         '**************************************************************************
         On Error GoTo ErrorHandler
-        Dim cls As ReportTemplate
+        Dim cls As Object
         PathToolTip.RemoveAll()
         ScheduleToolTip.RemoveAll()
         HintToolTip.RemoveAll()
@@ -107,7 +107,6 @@ Partial Class RevokePermissionWizard
         If _currentFrame = 5 Or (_currentFrame = 3 And FolderModeRadioButton.Checked = True) Then
             If OptSecondary.Checked Then
                 cls = Nothing
-                cls = New ReportTemplate
 
                 IsblnSchedule = False
                 ' The template name is checked for duplicates only when no search is loaded and a

@@ -201,9 +201,9 @@ Partial Friend Class RevokePermissionWizard
                             If (cboScheduleTask.SelectedIndex = -1) Then
                                 _credentials = New ReportSettings
                                 If (gTaskSettings.Mode = "Create") Then
-                                    InitializeTaskDetails(_credentials)
+                                    GetDefaultSchedule(_credentials)
                                 Else
-                                    GetTaskDetailsFromSchedule(Trim(TxtTaskName.Text), _credentials)
+                                    LoadTaskDetails(Trim(TxtTaskName.Text), _credentials)
                                 End If
 
                                 LoadTaskDetails()
@@ -362,9 +362,9 @@ Partial Friend Class RevokePermissionWizard
                         If (cboScheduleTask.SelectedIndex = -1) Then
                             _credentials = New ReportSettings
                             If (gTaskSettings.Mode = "Create") Then
-                                InitializeTaskDetails(_credentials)
+                                GetDefaultSchedule(_credentials)
                             Else
-                                GetTaskDetailsFromSchedule(Trim(TxtTaskName.Text), _credentials)
+                                LoadTaskDetails(Trim(TxtTaskName.Text), _credentials)
                             End If
 
                             LoadTaskDetails()

@@ -46,7 +46,7 @@ Partial Friend Class RevokePermissionWizard
                     rsShare = CreateObject("ADODB.Recordset")
                     If OpenRecordSet(rsShare, "Select * from [tblShares] where [ServerName] in " & strServerCollection, conn, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly) Then
                         While Not rsShare.EOF()
-                            jia(SourceGrid, rsShare("Share Path").Value, _accountCollection, rsShare("DomainName").value, blnAdded)
+                            FnAddTextToListView(SourceGrid, rsShare("Share Path").Value, _accountCollection, rsShare("DomainName").value, blnAdded)
                             If blnAdded Then
                                 Exit While
                             End If
@@ -61,7 +61,7 @@ Partial Friend Class RevokePermissionWizard
                 If OpenDBConnectionEx(conn, ServerName) Then
                     If OpenRecordsetEx(conn, rsShare, "Select * from [" & strOLEDB & "tblShares] where [ServerName] in " & strServerCollection) Then
                         While Not rsShare.EOF()
-                            jia(SourceGrid, rsShare("Share Path").Value, _accountCollection, rsShare("DomainName").value, blnAdded)
+                            FnAddTextToListView(SourceGrid, rsShare("Share Path").Value, _accountCollection, rsShare("DomainName").value, blnAdded)
                             If blnAdded Then
                                 Exit While
                             End If
@@ -98,9 +98,9 @@ Partial Friend Class RevokePermissionWizard
 
         _searchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PowerExportActionDefaultHostSelection
         If _permissionManagerInfo.ReportKey = "Report213" Or _permissionManagerInfo.ReportKey = "Report222" Or _permissionManagerInfo.ReportKey = "Report211" Or _permissionManagerInfo.ReportKey = "Report213" Or _permissionManagerInfo.ReportKey = "Report214" Then
-            _searchInfo.EnumObjectType = FSObjectType.File
+            _searchInfo.EnumObjectType = 1
         Else
-            _searchInfo.EnumObjectType = FSObjectType.Folder
+            _searchInfo.EnumObjectType = 2
         End If
 
         frmEnterpriseWithShares.gobjReportInfo = _searchInfo
@@ -117,7 +117,7 @@ Partial Friend Class RevokePermissionWizard
             blnISAnyFoldersSelected = False
         End If
         ' IIf evaluates both arguments, so both controls are read. Index 0 picks tvwEnterprise.
-        CollectSelectedShares(IIf(frmEnterpriseWithShares.leh.SelectedIndex = 0, frmEnterpriseWithShares.tvwEnterprise, frmEnterpriseWithShares.ler), False, blnISAnyFoldersSelected)
+        CollectSelectedShares(IIf(frmEnterpriseWithShares.MainTabs.SelectedIndex = 0, frmEnterpriseWithShares.tvwEnterprise, frmEnterpriseWithShares.ReportTreeView), False, blnISAnyFoldersSelected)
         frmEnterpriseWithShares = Nothing
         If Not IsInputFromProgram Then
             ' Reports 222 to 225 take the user-specific path, and all others take the server path.
@@ -191,13 +191,13 @@ Partial Friend Class RevokePermissionWizard
         ' nor ProcessSpecicUserShareInput.
         If intPos < 220 Then
             Inclusion = New List(Of String)
-            jiq(REPORT_ID, Inclusion)
+            LoadReportHosts(REPORT_ID, Inclusion)
             ' The default cursor comes back only if nothing in between throws.
             Cursor.Current = Cursors.WaitCursor
-            If zEjmz(Inclusion, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) = True Then
-                qekatZ(Inclusion)
+            If HasEnumeratedHosts(Inclusion, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) = True Then
+                LoadHostShares(Inclusion)
             End If
-            sh8y8Z()
+            fnAdjustColumns()
             cmdCancel.Enabled = (SourceGrid.Rows.Count > 1 Or IsAnySharedFolderSelectedInListviewBR(SourceGrid))
             Cursor.Current = Cursors.Default
         End If
@@ -218,15 +218,15 @@ Partial Friend Class RevokePermissionWizard
             ' Input comes from the saved search name when a search is loaded, otherwise from the
             ' temporary report name.
             If Not IsSearchLoaded Then
-                jiq(TempReportName, Inclusion)
+                LoadReportHosts(TempReportName, Inclusion)
             Else
-                jiq(SearchReportName, Inclusion)
+                LoadReportHosts(SearchReportName, Inclusion)
             End If
             Cursor.Current = Cursors.WaitCursor
-            If zEjmz(Inclusion, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) = True Then
-                qekatZ(Inclusion)
+            If HasEnumeratedHosts(Inclusion, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) = True Then
+                LoadHostShares(Inclusion)
             End If
-            sh8y8Z()
+            fnAdjustColumns()
             cmdCancel.Enabled = (SourceGrid.Rows.Count > 1 Or IsAnySharedFolderSelectedInListviewBR(SourceGrid))
             Cursor.Current = Cursors.Default
         End If
@@ -394,7 +394,7 @@ Partial Friend Class RevokePermissionWizard
         If Not ISEmpty(strFilter) Then
             strFilter = Microsoft.VisualBasic.Left(strFilter, Len(strFilter) - 1)
         End If
-        jib()
+        LoadAllAccountsListToListView_Profile(objgrdview, Col, strFilter, strAcctype)
     End Sub
     ''' <summary>
     ''' Same as LoadAllAccountsListToListView but for several servers, with duplicate rows removed
@@ -490,7 +490,7 @@ Partial Friend Class RevokePermissionWizard
         If AccountInputTextBox.Enabled Then
             AccountInputTextBox.Focus()
         End If
-        jib()
+        UpdateAccountControls()
         ' Cancel is enabled only while the target grid has rows.
         cmdCancel.Enabled = (TargetGrid.Rows.Count > 0)
 

@@ -130,7 +130,7 @@ Partial Friend Class RevokePermissionWizard
                             lang = objkey.Key
                             ' Each map value must hold at least two items. A shorter list throws,
                             ' the Catch below ends the loop, and later entries are not added.
-                            AddSelectedAccountRow(TargetGrid, objkey.Key, objitem(0).ToString(), objitem(1).ToString())
+                            AddAccountRow(TargetGrid, objkey.Key, objitem(0).ToString(), objitem(1).ToString())
                         Next
 
                     End If

@@ -1,0 +1,378 @@
+Imports System.IO
+Imports System.Security.AccessControl
+Imports NTFSSecurityManagementSuiteCommon
+
+Namespace NtfsSecurityReports
+Partial Friend Class RevokePermissionWizard
+    Inherits System.Windows.Forms.Form
+
+    ''' <summary>The orphaned SIDs chosen for removal (orphaned-SID screen, frmOrphanedSID).</summary>
+    Private _SelectedOrphanedSID As New List(Of String)
+
+    ''' <summary>Back is available after the first step.</summary>
+    Private Sub EnableButtons()
+        cmdOK.Enabled = (_currentFrame > 1)
+    End Sub
+
+    ''' <summary>The grid columns fit their contents once folders were added.</summary>
+    Private Sub fnAdjustColumns()
+        SourceGrid.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.AllCells)
+    End Sub
+
+    ''' <summary>
+    ''' Adds a shared folder or file to the grid (evaluation limit included) and keeps its folder
+    ''' options in colFolders under its path. blnLimitReached tells the caller the row could not
+    ''' be added, so a loop over several shares stops.
+    ''' </summary>
+    Private Sub FnAddTextToListView(ByRef objGrid As DataGridView, ByRef strFolder As String, ByRef colFolders As Collection, ByVal strDomain As String, ByRef blnLimitReached As Boolean)
+        If colFolders Is Nothing Then colFolders = New Collection
+        AddSharedFolderToGrid(objGrid, strFolder, strDomain)
+        blnLimitReached = Not ReportHelpers.ListItemPresentBR(objGrid, strFolder)
+        If Not blnLimitReached And Not colFolders.Contains(strFolder) Then
+            Dim objFolderInfo As New SharedFolderInfo()
+            objFolderInfo.SharedFolderName = strFolder
+            colFolders.Add(objFolderInfo, strFolder)
+        End If
+    End Sub
+
+    ''' <summary>Adds the shares of a saved share profile, up to the evaluation limit.</summary>
+    Public Sub AddSharesFromProfile(ByRef objGrid As DataGridView, ByVal lstShares As List(Of ShareDomainWrapper))
+        Dim blnLimitReached As Boolean
+        If lstShares Is Nothing Then Exit Sub
+        For Each objShare As ShareDomainWrapper In lstShares
+            Dim strSharedFolder As String = objShare.SharePath
+            If Microsoft.VisualBasic.Right(strSharedFolder, 1) = "\" Then strSharedFolder = Mid(strSharedFolder, 1, Len(strSharedFolder) - 1)
+            If ReportHelpers.IsValidUNCPath(strSharedFolder) And Not ReportHelpers.ListItemPresentBR(objGrid, strSharedFolder) Then
+                FnAddTextToListView(objGrid, strSharedFolder, _accountCollection, objShare.DomainName, blnLimitReached)
+                If blnLimitReached Then Exit For
+            End If
+        Next
+        fnAdjustColumns()
+    End Sub
+
+    ''' <summary>
+    ''' The hosts stored for a report or search (tblRevokeHostsListForObjectEnum) go into
+    ''' lstHosts, server names without their domain.
+    ''' </summary>
+    Private Sub LoadReportHosts(ByVal strTaskName As String, ByRef lstHosts As List(Of String))
+        Dim objConnection As Object = Nothing
+        Dim objRecordset As Object = Nothing
+        Dim blnOpen As Boolean
+        Try
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                objConnection = CreateObject("ADODB.Connection")
+                If Not OpenConnection(objConnection, GObj_DataHandler.DbName(PERMISSION_MANAGER)) Then Exit Sub
+                objRecordset = CreateObject("ADODB.Recordset")
+                blnOpen = OpenRecordSet(objRecordset, "Select [Host Name] from [tblRevokeHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName), objConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
+            Else
+                If Not OpenDBConnectionEx(objConnection, GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER)) Then Exit Sub
+                blnOpen = mGlob.OpenRecordsetEx(objConnection, objRecordset, "Select [Host Name] from [PermissionManagertblRevokeHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName))
+            End If
+            If blnOpen Then
+                Do While Not objRecordset.EOF
+                    Dim strHost As String = objRecordset("Host Name").Value.ToString()
+                    strHost = Mid(strHost, InStr(strHost, "\") + 1)
+                    If Not lstHosts.Contains(strHost) Then lstHosts.Add(strHost)
+                    objRecordset.MoveNext()
+                Loop
+            End If
+        Catch ex As Exception
+            WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "LoadReportHosts")
+        Finally
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                If objRecordset IsNot Nothing Then CloseRecordset(objRecordset)
+                If objConnection IsNot Nothing Then CloseConnection(objConnection)
+            Else
+                If objRecordset IsNot Nothing Then CloseRecordsetEx(objRecordset)
+                If objConnection IsNot Nothing Then CloseDBConnectionEx(objConnection)
+            End If
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' True when the share enumeration has results for at least one of the hosts (the others are
+    ''' left out of lstHosts), so their shares can be loaded.
+    ''' </summary>
+    Private Function HasEnumeratedHosts(ByRef lstHosts As List(Of String), ByVal strTab As String, ByVal strDbName As String, ByVal strResName As String) As Boolean
+        Dim lstMissing As New List(Of String)
+        CollectServersWithoutStatus(lstHosts, strTab, strDbName, lstMissing, strResName)
+        For Each strHost As String In lstMissing
+            lstHosts.Remove(strHost)
+        Next
+        Return lstHosts.Count > 0
+    End Function
+
+    ''' <summary>Loads the enumerated shares of the hosts into the source grid.</summary>
+    Private Sub LoadHostShares(ByVal lstHosts As List(Of String))
+        LoadSharesForServers(lvwFolders, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), _accountCollection, lstHosts, GObj_DataHandler.GetTableResName("Enumerator"))
+    End Sub
+
+    ''' <summary>
+    ''' The accounts of a domain (its DC enumeration) of the chosen kinds go into the grid.
+    ''' </summary>
+    Private Sub ScanActiveDirectoryForSecurityPrincipals(ByVal strDCQuery As String, ByRef objGrid As DataGridView, ByVal strDC As String, ByVal strDbName As String, ByVal blnUser As Boolean, ByVal blnLocal As Boolean, ByVal blnGlobal As Boolean)
+        Dim strFilter As String = ""
+        If blnUser Then strFilter = strFilter & "'User',"
+        If blnLocal Then strFilter = strFilter & "'Local Group ',"
+        If blnGlobal Then strFilter = strFilter & "'Global Group',"
+        If Not ISEmpty(strFilter) Then strFilter = Microsoft.VisualBasic.Left(strFilter, Len(strFilter) - 1)
+        LoadAllAccountsListToListView(strDCQuery, objGrid, strDC, strFilter, strDbName)
+        UpdateAccountControls()
+    End Sub
+
+    ''' <summary>
+    ''' The checked account nodes of an account picker's tree (tag "*$^&amp;@type") go into
+    ''' _folderServerMap: account name -> (account type, parent node text).
+    ''' </summary>
+    Private Sub CollectSelectedUsers1(ByRef objTree As TreeView, ByVal blnIsCancelled As Boolean, ByVal blnCollect As Boolean)
+        If objTree Is Nothing Or blnIsCancelled Then Exit Sub
+        If _folderServerMap Is Nothing Then _folderServerMap = New Dictionary(Of String, List(Of String))
+        For Each objNode As TreeNode In objTree.Nodes
+            CollectCheckedAccountNodes(objNode)
+        Next
+    End Sub
+
+    Private Sub CollectCheckedAccountNodes(ByVal objNode As TreeNode)
+        Dim strTag As String = CStr(objNode.Tag & "")
+        If (objNode.Checked Or objNode.ImageKey = "checked1") And strTag.StartsWith("*$^&@") Then
+            If Not _folderServerMap.ContainsKey(objNode.Text) Then
+                _folderServerMap.Add(objNode.Text, New List(Of String) From {strTag.Replace("*$^&@", "").Trim(), IIf(objNode.Parent Is Nothing, "", objNode.Parent.Text)})
+            End If
+        End If
+        For Each objChild As TreeNode In objNode.Nodes
+            CollectCheckedAccountNodes(objChild)
+        Next
+    End Sub
+
+    ''' <summary>The checked accounts of the picker's tree become rows of the accounts grid.</summary>
+    Private Sub CollectSelectedUsers(ByRef objTree As TreeView, ByVal blnIsCancelled As Boolean, ByVal blnCollect As Boolean)
+        If _folderServerMap Is Nothing Then _folderServerMap = New Dictionary(Of String, List(Of String)) Else _folderServerMap.Clear()
+        CollectSelectedUsers1(objTree, blnIsCancelled, blnCollect)
+        For Each objEntry As KeyValuePair(Of String, List(Of String)) In _folderServerMap
+            If Not ReportHelpers.ListItemPresentBR(TargetGrid, objEntry.Key) Then AddAccountRow(TargetGrid, objEntry.Key, objEntry.Value(0), objEntry.Value(1))
+        Next
+    End Sub
+
+    ''' <summary>Remove/clear and Next follow whether accounts are listed.</summary>
+    Private Sub UpdateAccountControls()
+        RemoveAccountButton.Enabled = (TargetGrid.Rows.Count > 0)
+        ClearAccountsButton.Enabled = (TargetGrid.Rows.Count > 0)
+        cmdCancel.Enabled = (TargetGrid.Rows.Count > 0)
+    End Sub
+
+    ''' <summary>The schedule frame matching the chosen schedule type is shown.</summary>
+    Private Sub ShowScheduleFrame()
+        FrmScheduleInfo0.Visible = (cboScheduleTask.SelectedIndex = 0)
+        FrmScheduleInfo1.Visible = (cboScheduleTask.SelectedIndex = 1)
+        FrmScheduleInfo2.Visible = (cboScheduleTask.SelectedIndex = 2)
+        FrmScheduleInfo3.Visible = (cboScheduleTask.SelectedIndex = 3)
+        FrmScheduleInfo4.Visible = (cboScheduleTask.SelectedIndex = 6)
+    End Sub
+
+    ''' <summary>The task's details (name, run-as account, start time, schedule type) shown.</summary>
+    Private Sub LoadTaskDetails()
+        If _credentials Is Nothing Then Exit Sub
+        If Not ISEmpty(_credentials.m_strTaskName) Then TxtTaskName.Text = _credentials.m_strTaskName
+        txtRunas.Text = _credentials.m_strRunAs
+        If _credentials.m_lScheduleType >= 0 And _credentials.m_lScheduleType < cboScheduleTask.Items.Count Then cboScheduleTask.SelectedIndex = _credentials.m_lScheduleType
+        If IsDate(_credentials.m_strStartTime) Then dtpStartTime.Value = CDate(_credentials.m_strStartTime)
+        ShowScheduleFrame()
+    End Sub
+
+    ''' <summary>
+    ''' The task's settings from the schedule controls go into _credentials and the task is
+    ''' registered with the Task Scheduler (replacing one of the same name) to start the scheduled
+    ''' runner with the task's name. False, with the scheduler's reason shown, when it refuses.
+    ''' </summary>
+    Private Function SaveTaskDetailsInSchedule(ByVal strMode As String) As Boolean
+        Dim strError As String = String.Empty
+        If _credentials Is Nothing Then _credentials = New ReportSettings
+        _credentials.m_strTaskName = Trim(TxtTaskName.Text)
+        _credentials.m_strRunAs = Trim(txtRunas.Text)
+        _credentials.m_lScheduleType = cboScheduleTask.SelectedIndex
+        _credentials.m_strStartTime = dtpStartTime.Value.ToString("HH:mm")
+        _credentials.m_blnIsReCreated = (strMode <> "Create")
+        Dim objTrigger As New PelveraTaskScheduler.ScheduleTrigger
+        objTrigger.EnableSchedule = True
+        objTrigger.StartDateTime = dtpStartTime.Value
+        Select Case cboScheduleTask.SelectedIndex
+            Case 1
+                objTrigger.ScheduleRunType = PelveraTaskScheduler.ScheduleTaskRunType.Weekly
+            Case 3
+                objTrigger.ScheduleRunType = PelveraTaskScheduler.ScheduleTaskRunType.Once
+            Case Else
+                objTrigger.ScheduleRunType = PelveraTaskScheduler.ScheduleTaskRunType.Daily
+        End Select
+        Dim objAction As New PelveraTaskScheduler.ScheduleTaskAction
+        objAction.ActionType = PelveraTaskScheduler.ScheduleTaskActionType.StartProgram
+        objAction.ScheduleTaskRunnerAbsolutePath = Application.StartupPath & "\NTFSSecurityManagementSuiteSchedule.exe"
+        objAction.ScheduleTaskRunnerArguments = _credentials.m_strTaskName
+        Dim objSettings As New PelveraTaskScheduler.ScheduleTaskSettings
+        objSettings.ScheduleTaskName = _credentials.m_strTaskName
+        objSettings.UserName = _credentials.m_strRunAs
+        objSettings.Password = _credentials.m_strPassword
+        objSettings.EnableSchedule = True
+        objSettings.Triggers = New List(Of PelveraTaskScheduler.ScheduleTrigger) From {objTrigger}
+        objSettings.Actions = New List(Of PelveraTaskScheduler.ScheduleTaskAction) From {objAction}
+        objSettings.SaveSettings(strError)
+        If Not ISEmpty(strError) Then
+            MsgBox("Unable to save the task " & Quotes(_credentials.m_strTaskName) & ":" & vbCrLf & strError, MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
+            Return False
+        End If
+        Return True
+    End Function
+
+    ''' <summary>The checked task name becomes the task settings' name.</summary>
+    Private Sub ValidateName(ByVal strTaskName As String, ByVal blnFolderMode As Boolean)
+        gTaskSettings.TaskName = strTaskName
+    End Sub
+
+    ''' <summary>The task settings take the task's name and kind before its data is moved.</summary>
+    Private Sub ValidateTaskDetails(ByVal strTaskName As String, ByVal strReportID As String, ByVal blnFolderMode As Boolean, ByVal blnEdit As Boolean, ByVal strCategory As String, ByVal strType As String)
+        gTaskSettings.TaskName = strTaskName
+        gTaskSettings.TaskType = ReportHelpers.PermissionType.PermissionTypeRevoke
+        gTaskSettings.HasReportRequiringSharesListSelection = (SourceGrid.Rows.Count > 0)
+        gTaskSettings.HasReportRequiringUsersListSelection = (TargetGrid.Rows.Count > 0)
+    End Sub
+
+    ''' <summary>
+    ''' The explicit entries of a shared folder (its ACL) become rows of the entries grid: path,
+    ''' account, type, rights. Where ACLs cannot be read the folder gets no rows.
+    ''' </summary>
+    Private Sub AddSharedFolderEntry(ByVal strFolder As String)
+        Try
+            If ViewGroups.Columns.Count = 0 Then
+                ViewGroups.Columns.Add("Path", "Shared Folder/File")
+                ViewGroups.Columns.Add("Account", "Account")
+                ViewGroups.Columns.Add("Type", "Type")
+                ViewGroups.Columns.Add("Rights", "Permissions")
+            End If
+            Dim objSecurity As FileSystemSecurity
+            If Directory.Exists(strFolder) Then objSecurity = Directory.GetAccessControl(strFolder) Else objSecurity = File.GetAccessControl(strFolder)
+            For Each objRule As FileSystemAccessRule In objSecurity.GetAccessRules(True, False, GetType(System.Security.Principal.NTAccount))
+                ViewGroups.Rows.Add(strFolder, objRule.IdentityReference.Value, objRule.AccessControlType.ToString(), objRule.FileSystemRights.ToString())
+            Next
+        Catch ex As Exception
+            WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "AddSharedFolderEntry")
+        End Try
+    End Sub
+
+    ''' <summary>Rows of the same shared folder are put together (sorted by the first column).</summary>
+    Private Sub Grouping(Optional ByVal objGrid As DataGridView = Nothing)
+        If objGrid Is Nothing Then objGrid = ViewGroups
+        If objGrid.Columns.Count > 0 And objGrid.Rows.Count > 1 Then objGrid.Sort(objGrid.Columns(0), System.ComponentModel.ListSortDirection.Ascending)
+    End Sub
+
+    ''' <summary>
+    ''' The entries chosen for replacement: each selected row of the entries grid (path, account)
+    ''' mapped to its (type, rights).
+    ''' </summary>
+    Private Sub InitializeSelectedEntriesForReplacePerm(Optional ByVal strReportName As String = "")
+        lstOfEntries = New Dictionary(Of List(Of String), List(Of String))
+        For Each objRow As DataGridViewRow In ViewGroups.SelectedRows
+            If Not objRow.IsNewRow And objRow.Cells.Count >= 4 Then
+                lstOfEntries.Add(New List(Of String) From {CStr(objRow.Cells(0).Value & ""), CStr(objRow.Cells(1).Value & "")}, New List(Of String) From {CStr(objRow.Cells(2).Value & ""), CStr(objRow.Cells(3).Value & "")})
+            End If
+        Next
+    End Sub
+
+    ''' <summary>As InitializeSelectedEntriesForReplacePerm, for a scheduled task being edited.</summary>
+    Private Sub InitializeSelectedEntriesForReplacePermForSchedule()
+        InitializeSelectedEntriesForReplacePerm(gTaskSettings.TaskName)
+    End Sub
+
+    ''' <summary>The checked permissions of the permission tree become the permissions to revoke.</summary>
+    Private Sub CollectSelectedPermissions()
+        _permissionManagerInfo.ApplyPermissions = New List(Of String)
+        If WeeklyRadioButton.Checked Then Exit Sub
+        For Each objNode As TreeNode In CheckableFolderTree.Nodes
+            CollectCheckedNodeTexts(objNode, _permissionManagerInfo.ApplyPermissions)
+        Next
+    End Sub
+
+    ''' <summary>As CollectSelectedPermissions, from the replacement permission tree.</summary>
+    Private Sub CollectSelectedPermissionsForReplace()
+        _permissionManagerInfo.ApplyPermissions = New List(Of String)
+        For Each objNode As TreeNode In FolderTree.Nodes
+            CollectCheckedNodeTexts(objNode, _permissionManagerInfo.ApplyPermissions)
+        Next
+    End Sub
+
+    Private Sub CollectCheckedNodeTexts(ByVal objNode As TreeNode, ByVal lstTexts As List(Of String))
+        If objNode.Checked Then lstTexts.Add(objNode.Text)
+        For Each objChild As TreeNode In objNode.Nodes
+            CollectCheckedNodeTexts(objChild, lstTexts)
+        Next
+    End Sub
+
+    ''' <summary>The accounts of the accounts grid become the accounts to revoke.</summary>
+    Private Sub CollectReplaceUsers()
+        _permissionManagerInfo.SelectedAccounts = New List(Of String)
+        For Each objRow As DataGridViewRow In TargetGrid.Rows
+            If Not objRow.IsNewRow AndAlso Not ISEmpty(objRow.Cells(0).Value & "") Then _permissionManagerInfo.SelectedAccounts.Add(Trim(objRow.Cells(0).Value))
+        Next
+    End Sub
+
+    ''' <summary>The run-as account of the task is shown with the task's settings.</summary>
+    Private Sub InitializeUserCredentials()
+        If _credentials Is Nothing Then _credentials = New ReportSettings
+        If ISEmpty(_credentials.m_strRunAs) Then _credentials.m_strRunAs = Environment.UserDomainName & "\" & Environment.UserName
+        txtRunas.Text = _credentials.m_strRunAs
+    End Sub
+
+    ''' <summary>
+    ''' The run-now summary: what will be revoked from which shared folders, shown before Finish.
+    ''' </summary>
+    Private Sub ShowBodyInstructionInExcel()
+        NotesRichTextBox.Clear()
+        NotesRichTextBox.AppendText("Shared folders/files:" & vbCrLf)
+        For Each objRow As DataGridViewRow In SourceGrid.Rows
+            If Not objRow.IsNewRow AndAlso CStr(objRow.Cells(0).Value & "") <> "Click here to add shared folder" Then NotesRichTextBox.AppendText("  " & objRow.Cells(0).Value & vbCrLf)
+        Next
+        If DailyRadioButton.Checked Then
+            NotesRichTextBox.AppendText("Accounts:" & vbCrLf)
+            For Each objRow As DataGridViewRow In TargetGrid.Rows
+                If Not objRow.IsNewRow Then NotesRichTextBox.AppendText("  " & objRow.Cells(0).Value & vbCrLf)
+            Next
+        End If
+        If Not _permissionManagerInfo.ApplyPermissions Is Nothing AndAlso _permissionManagerInfo.ApplyPermissions.Count > 0 Then
+            NotesRichTextBox.AppendText("Permissions: " & String.Join(", ", _permissionManagerInfo.ApplyPermissions) & vbCrLf)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Finish: the wizard's choices go into the selection object the main window hands to the
+    ''' permission analyser (shared folders, accounts, orphaned SIDs, options), and the run is no
+    ''' longer cancelled.
+    ''' </summary>
+    Private Sub SaveSearch(ByVal blnIsNew As Boolean, ByVal strReportName As String)
+        With _permissionManagerInfo
+            .SharedFolderList = New List(Of String)
+            For Each objRow As DataGridViewRow In SourceGrid.Rows
+                If Not objRow.IsNewRow AndAlso Not ISEmpty(objRow.Cells(0).Value & "") AndAlso CStr(objRow.Cells(0).Value) <> "Click here to add shared folder" Then .SharedFolderList.Add(Trim(objRow.Cells(0).Value))
+            Next
+            If DailyRadioButton.Checked Then CollectReplaceUsers()
+            .RemoveAllAccount = OnceRadioButton.Checked
+            .RemoveSelectedAccount = DailyRadioButton.Checked
+            .RemoveOrphanedAccount = ScheduleRadioButton.Checked
+            .OrphanedSID = SelectedOrphanedSID
+            .ApplySubDirs = ReadOnlyCheckBox.Checked
+            .ApplySubFiles = AuditCheckBox.Checked
+            .Subfolderlevel = Subfolderlevel
+            .SearchReportName = strReportName
+            .IsDialogCancelled = False
+        End With
+    End Sub
+
+    ''' <summary>Finish for a search not saved yet: as SaveSearch under the report's name.</summary>
+    Private Sub AddSearch(ByVal strReportID As String, ByRef objGrid As DataGridView, ByRef objTree As TreeView, ByVal strReportName As String)
+        SaveSearch(True, strReportName)
+    End Sub
+
+    ''' <summary>A template name is free when no saved search uses it.</summary>
+    Private Function IsTemplateNameAvailable(ByVal strName As String) As Boolean
+        Return Not ReportHelpers.LoadManagerSavedSearchReports().ContainsKey(strName)
+    End Function
+
+End Class
+End Namespace
