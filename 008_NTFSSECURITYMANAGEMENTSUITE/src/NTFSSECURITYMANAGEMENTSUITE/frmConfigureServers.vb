@@ -394,7 +394,7 @@ Public Class frmConfigureServers
         Try
             TvwShares.Nodes.Clear()
             If OptNetBrowser.Checked = True Then
-                EnumerationMode = eEnumerationMode.NetBrowser
+                EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
                 ChkADDomainControllers.Enabled = False
                 ChkADServers.Enabled = False
                 ChkADWorkstations.Enabled = False
@@ -409,7 +409,7 @@ Public Class frmConfigureServers
                 ChkADWorkstations.Checked = IsADWorkstations
                 ChkADServers.Checked = IsADServers
                 ChkADDomainControllers.Checked = IsADDomainControllers
-                EnumerationMode = eEnumerationMode.ActiveDirectory
+                EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration
             End If
             ReportHelpers.FillTreeWithDomainsEXWithSeperator(TvwShares, False, False, "computers", False)
             TvwShares.Nodes(0).Expand()
@@ -943,9 +943,9 @@ Public Class frmConfigureServers
                     ServerInfo.Add(hostInfo)
                 Next
                 If OptNetBrowser.Checked Then
-                    EnumerationMode = eEnumerationMode.NetBrowser
+                    EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
                 ElseIf OptAD.Checked Then
-                    EnumerationMode = eEnumerationMode.ActiveDirectory
+                    EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration
                 End If
                 ' Persists the enumeration mode and the three directory options so the next open
                 ' restores them through GetEnumSettings.
@@ -1006,7 +1006,7 @@ Public Class frmConfigureServers
                                        "Enter domain name and user account to connect to the domain."
                 .lblDomainName.Text = "    Domain Name: "
                 .lblDomainName.Location = New System.Drawing.Point(25, 64)
-                .OperationMode = eOperationMode.Unknown
+                .OperationMode = NTFSSecurityManagementSuiteCommon.frmEnumeration.Mode.Create
             End With
             If dlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                 With My.Forms.frmConfigurationSettings
@@ -1336,7 +1336,7 @@ Public Class frmConfigureServers
             ' Later visits keep the user's checks.
             If isdomainEnum = False Then
                 GetEnumSettings()
-                If EnumerationMode = eEnumerationMode.NetBrowser Then
+                If EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                     ' Setting the radio buttons raises optAD_CheckedChanged, which fills the tree;
                     ' it is cleared and filled again below.
                     OptNetBrowser.Checked = True

@@ -288,7 +288,7 @@ Partial Public Class frmShareSelection
     Private Sub ShowProcessingDialog()
         ' A new dialog is made for each enumeration, and ShowDialog blocks until it closes.
         ' GetFolders and AddFileNodes read this field to notice Cancel.
-        mobjProcessingDialog = New ProgressDialogController
+        mobjProcessingDialog = New ProcessingDialog
         mobjProcessingDialog.DialogCaption = "Enumerating..."
         mobjProcessingDialog.DataCollectorObject = Me
         mobjProcessingDialog.ProgressDialog = frmStatusDialog

@@ -172,7 +172,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
 #End Region
 
 #Region " enumerate AD event on button click"
-        Private Sub LoadDomainTree(sender As Object, e As EventArgs) Handles ScanButton.Click
+        Private Sub LoadDomainTree(sender As Object, e As EventArgs) Handles EnumerateButton.Click
             ' enumerates the selected domain
             PermissionTree.Nodes.Clear()
             Try
@@ -224,11 +224,11 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
 
 #Region " node mouse click event"
         ''' <summary>
-        ''' The button is enabled only while at least one node in ResultTree is checked.
+        ''' The button is enabled only while at least one node in SharesTree is checked.
         ''' </summary>
-        Private Sub OnTreeViewNodeMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles ResultTree.NodeMouseClick
+        Private Sub OnTreeViewNodeMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles SharesTree.NodeMouseClick
             ' enables the connect button when nodes are selected
-            ConfirmButton.Enabled = HasCheckedNodes(Me.ResultTree)
+            ConfirmButton.Enabled = HasCheckedNodes(Me.SharesTree)
         End Sub
 #End Region
 
@@ -500,7 +500,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
 #End Region
 
 #Region " other UI events"
-        Private Sub OnNoOperation(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ReportToolButton.Click
+        Private Sub OnNoOperation(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ReportButton.Click
         End Sub
 
         ''' <summary>

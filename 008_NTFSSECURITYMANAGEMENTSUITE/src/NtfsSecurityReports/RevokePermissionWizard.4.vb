@@ -109,7 +109,7 @@ Partial Friend Class RevokePermissionWizard
                             strSQLServerName = "MDB"
                         ElseIf ADConnectionManager.BackEndDatabase = 1 Then 'SQL
                             strSQLServerName = "SQL"
-                            If ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.Installtime Then
+                            If ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.ALREADY_EXISTS Then
                                 blnSetupDB = True
                             Else
                                 blnSetupDB = False
