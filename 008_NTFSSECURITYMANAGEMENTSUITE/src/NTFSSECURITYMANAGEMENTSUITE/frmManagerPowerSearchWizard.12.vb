@@ -135,13 +135,13 @@ Partial Public Class frmManagerPowerSearchWizard
         Dim dctItemsListWithType As New Dictionary(Of Integer, String)
 
         Try
-            If objfrmUserSel.RadioThisComputer.Checked = True Then
+            If objfrmUserSel.DomainsRadioButton.Checked = True Then
                 Dim str As String = String.Empty
                 str = objfrmUserSel.tvwSelected.Nodes.Item("dc").FirstNode.Text
                 dctItemsListWithType.Add(0, str)
-            ElseIf objfrmUserSel.RadioSavedProfile.Checked = True Then
-                If Not objfrmUserSel.cboSavedUserProfiiles.SelectedItem.ToString = "--Select a Profile--" Then
-                    dctItemsListWithType.Add(1, objfrmUserSel.cboSavedUserProfiiles.Text)
+            ElseIf objfrmUserSel.ProfileRadioButton.Checked = True Then
+                If Not objfrmUserSel.ProfileComboBox.SelectedItem.ToString = "--Select a Profile--" Then
+                    dctItemsListWithType.Add(1, objfrmUserSel.ProfileComboBox.Text)
                 End If
             End If
         Catch ex As Exception

@@ -125,18 +125,18 @@ Partial Public Class frmPowerSearchWizard
     Public Function GetInputsFromUserListServerSelection(ByRef objfrmUserSel As frmUserListServerSelection) As Dictionary(Of Integer, String)
         Dim dctSelectedItems As New Dictionary(Of Integer, String)
         Try
-            If objfrmUserSel.mct.Checked = True Then
+            If objfrmUserSel.DomainsRadioButton.Checked = True Then
                 Dim strServerName As String = String.Empty
                 ' Only the first server under the "dc" node is taken, and further entries are
                 ' ignored.
                 strServerName = objfrmUserSel.tvwSelected.Nodes.Item("dc").FirstNode.Text
                 dctSelectedItems.Add(0, strServerName)
-            ElseIf objfrmUserSel.mcs.Checked = True Then
+            ElseIf objfrmUserSel.ProfileRadioButton.Checked = True Then
                 ' The test reads SelectedItem while the stored value is the combo box Text. With
                 ' no selection, SelectedItem is Nothing and the resulting exception is logged,
                 ' leaving the dictionary empty.
-                If objfrmUserSel.cboSelectUserProfile.SelectedItem.ToString() <> "--Select a Profile--" Then
-                    dctSelectedItems.Add(1, objfrmUserSel.cboSelectUserProfile.Text)
+                If objfrmUserSel.ProfileComboBox.SelectedItem.ToString() <> "--Select a Profile--" Then
+                    dctSelectedItems.Add(1, objfrmUserSel.ProfileComboBox.Text)
                 End If
             End If
         Catch ex As Exception
