@@ -9,6 +9,136 @@ Partial Friend Class RevokePermissionWizard
     ''' <summary>The orphaned SIDs chosen for removal (orphaned-SID screen, frmOrphanedSID).</summary>
     Private _SelectedOrphanedSID As New List(Of String)
 
+    Private Const AddSharedFolderLinkText As String = "Click here to add shared folder"
+
+    ''' <summary>
+    ''' Opening the wizard: its tables are checked, the grids get their columns (the shared folder
+    ''' grid its "Click here to add shared folder" link row), the scan profiles are listed and the
+    ''' first step is shown with Back disabled (cmdOK is Back, cmdCancel is Next).
+    ''' </summary>
+    Private Sub RevokePermissionWizard_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+        Try
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                GObj_DataHandler.CheckDb("Enumerator")
+                GObj_DataHandler.CheckDb("ViewReport")
+                GObj_DataHandler.CheckDb("Permission Manager")
+            Else
+                GObj_DataHandler.CheckSQLDBTables("Enumerator")
+                GObj_DataHandler.CheckSQLDBTables("ViewReport")
+                GObj_DataHandler.CheckSQLDBTables("Permission Manager")
+            End If
+            If _permissionManagerInfo Is Nothing Then _permissionManagerInfo = New PermissionManagerinfo
+            _permissionManagerInfo.ReportKey = REPORT_ID
+            If _searchInfo Is Nothing Then _searchInfo = New SearchInfo
+            If OrphanedSID Is Nothing Then OrphanedSID = New List(Of String)
+
+            If SourceGrid.Columns.Count = 0 Then
+                SourceGrid.Columns.Add("SharedFolder", "Shared Folder/File")
+                SourceGrid.Columns.Add("Domain", "Domain")
+                SourceGrid.Columns.Add("Remove", "")
+                SourceGrid.AllowUserToAddRows = False
+                SourceGrid.Rows.Add(AddSharedFolderLinkText)
+                SourceGrid.Rows(0).Cells(0).Style.ForeColor = Color.Blue
+            End If
+            If TargetGrid.Columns.Count = 0 Then
+                TargetGrid.Columns.Add("Account", "Account")
+                TargetGrid.Columns.Add("Type", "Type")
+                TargetGrid.Columns.Add("Remove", "")
+            End If
+            ReportHelpers.LoadSavedProfiles(FolderLevelComboBox)
+
+            Me.Text = "Revoke Permissions Wizard"
+            TempReportName = Microsoft.VisualBasic.Compatibility.VB6.Support.Format(Today, "yyyy-mm-dd") & " " & Replace(CStr(TimeOfDay), ":", ".")
+            cmdOK.Text = "&Back"
+            cmdCancel.Text = "&Next"
+            cmdOK.Enabled = False
+            cmdCancel.Enabled = True
+            _finalFrame = 6
+            _currentFrame = 1
+            ToggleFrames()
+        Catch ex As Exception
+            WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "frmRevokePermissionWizard_Load")
+        End Try
+    End Sub
+
+    ''' <summary>Closing a wizard that was not finished asks first; No keeps it open.</summary>
+    Private Sub RevokePermissionWizard_FormClosing(ByVal eventSender As System.Object, ByVal eventArgs As FormClosingEventArgs) Handles Me.FormClosing
+        If Not _isClosing AndAlso _permissionManagerInfo IsNot Nothing AndAlso _permissionManagerInfo.IsDialogCancelled Then
+            If MessageBox.Show("Are you sure you want to close the Revoke Permissions wizard?", mVariables.GStr_MsgCap, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.No Then
+                eventArgs.Cancel = True
+                Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
+            End If
+        End If
+    End Sub
+
+    ''' <summary>The next wizard opened starts without this one's input flag.</summary>
+    Private Sub RevokePermissionWizard_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As FormClosedEventArgs) Handles Me.FormClosed
+        IsInputAlreadyGiven = False
+    End Sub
+
+    ''' <summary>Cancel/Close: the run is cancelled.</summary>
+    Private Sub cmdClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdClose.Click
+        If _permissionManagerInfo IsNot Nothing Then _permissionManagerInfo.IsDialogCancelled = True
+        Me.Close()
+    End Sub
+
+    ''' <summary>Back (cmdOK): one step back; Next is offered again.</summary>
+    Private Sub BackButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
+        If _currentFrame > 1 Then _currentFrame = _currentFrame - 1S
+        cmdOK.Enabled = (_currentFrame > 1)
+        cmdCancel.Text = "&Next"
+        cmdCancel.Enabled = True
+        ToggleFrames()
+    End Sub
+
+    ''' <summary>
+    ''' The revoke option: 0 all accounts of the folders, 1 a selected set of accounts, 2 replace
+    ''' the entries with new permissions.
+    ''' </summary>
+    Private Sub RevokeOption_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FolderModeRadioButton.CheckedChanged, AccountModeRadioButton.CheckedChanged, OptInherit.CheckedChanged
+        If FolderModeRadioButton.Checked Then
+            RevokeMode = 0
+        ElseIf AccountModeRadioButton.Checked Then
+            RevokeMode = 1
+        ElseIf OptInherit.Checked Then
+            RevokeMode = 2
+        End If
+        _isFolderMode = FolderModeRadioButton.Checked
+    End Sub
+
+    ''' <summary>The link row of the shared folder grid opens the share picker.</summary>
+    Private Sub SourceGrid_CellClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles SourceGrid.CellClick
+        If e.RowIndex < 0 Or e.ColumnIndex <> 0 Then Exit Sub
+        If CStr(SourceGrid.Rows(e.RowIndex).Cells(0).Value & "") = AddSharedFolderLinkText Then SelectEnterpriseShares(sender, e)
+    End Sub
+
+    ''' <summary>
+    ''' Orphaned SIDs: the orphaned-SID screen scans the listed folders and returns the SIDs chosen
+    ''' for removal.
+    ''' </summary>
+    Private Sub SelectOrphanedSIDs(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ImportButton.Click
+        Try
+            Dim objOrphanedSIDForm As New NTFSSECURITYMANAGEMENTSUITE.frmOrphanedSID()
+            objOrphanedSIDForm.SharedFolders = SourceGrid
+            objOrphanedSIDForm.ApplySubDirs = ReadOnlyCheckBox.Checked
+            objOrphanedSIDForm.ApplySubFiles = AuditCheckBox.Checked
+            objOrphanedSIDForm.OrphanedSID = OrphanedSID
+            objOrphanedSIDForm.SelectedOrphanedSID = SelectedOrphanedSID
+            objOrphanedSIDForm.Subfolderlevel = Subfolderlevel
+            objOrphanedSIDForm.IncludeLevels = IncludeLevels
+            objOrphanedSIDForm.ApplyonNlevel = ApplyonNlevel
+            objOrphanedSIDForm.ApplyUptoNlevel = ApplyUptoNlevel
+            objOrphanedSIDForm.ApplyafterNlevel = ApplyafterNlevel
+            objOrphanedSIDForm.ApplyLeafNodes = ApplyLeafNodes
+            If objOrphanedSIDForm.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                OrphanedSID = objOrphanedSIDForm.OrphanedSID
+                SelectedOrphanedSID = objOrphanedSIDForm.SelectedOrphanedSID.Distinct().ToList()
+            End If
+        Catch ex As Exception
+            WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "btnSelect_Click")
+        End Try
+    End Sub
+
     ''' <summary>Back is available after the first step.</summary>
     Private Sub EnableButtons()
         cmdOK.Enabled = (_currentFrame > 1)

@@ -83,7 +83,7 @@ Partial Friend Class RevokePermissionWizard
     ''' Shows the enterprise share picker and feeds the chosen shares into the grid. Report keys
     ''' 211, 213, 214 and 222 enumerate files, and all others enumerate folders.
     ''' </summary>
-    Private Sub SelectEnterpriseShares(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ImportButton.Click
+    Private Sub SelectEnterpriseShares(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
         On Error Resume Next
         Dim blnISAnyFoldersSelected As Boolean
         Dim objCancel As DialogResult
