@@ -283,10 +283,9 @@ Partial Friend Class RevokePermissionWizard
         Next
     End Sub
 
-    ''' <summary>Remove/clear and Next follow whether accounts are listed.</summary>
+    ''' <summary>Remove (cmdRemoveAccounts) and Next follow whether accounts are listed.</summary>
     Private Sub UpdateAccountControls()
-        RemoveAccountButton.Enabled = (TargetGrid.Rows.Count > 0)
-        ClearAccountsButton.Enabled = (TargetGrid.Rows.Count > 0)
+        ShowPermissionsButton.Enabled = (TargetGrid.Rows.Count > 0)
         cmdCancel.Enabled = (TargetGrid.Rows.Count > 0)
     End Sub
 
