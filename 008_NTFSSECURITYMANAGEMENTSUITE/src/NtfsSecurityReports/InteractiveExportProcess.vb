@@ -1,8 +1,8 @@
 Namespace NtfsSecurityReports
 ''' <summary>
 ''' Exports a report grid as the export options dialog set it up (folder, name, format, Excel
-''' version, evaluation flag) through the common library's CSV, HTML or Excel exporter; in
-''' evaluation the exporters stop after the evaluation's rows.
+''' version, evaluation flag) through the common library's CSV, HTML or Excel exporter, or into
+''' a SQL table; in evaluation the exporters stop after the evaluation's rows.
 ''' </summary>
 Public Class InteractiveExportProcess
     Public objExportSettingsInfo As ExportSettingsInfo
@@ -10,6 +10,12 @@ Public Class InteractiveExportProcess
     Public Sub ExportFromGridView()
         Dim objExport As Object
         With objExportSettingsInfo
+            If UCase(.ExportFormat) = "SQL" Then
+                Dim objSQLExport As New SQLExportInfo
+                objSQLExport.lngTotalUnits = IIf(.IsEval, .MaxEvalRecordCount, -1)
+                objSQLExport.ExportDataGridContentsToSQL(.Grd, .ReportName, DateTime.Now.ToString(Globalization.CultureInfo.InvariantCulture), "", Nothing)
+                Exit Sub
+            End If
             Select Case UCase(.ExportFormat)
                 Case "HTML", "HTM"
                     objExport = New CustomHTMLExport()
