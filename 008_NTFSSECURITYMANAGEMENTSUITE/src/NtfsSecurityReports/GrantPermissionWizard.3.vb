@@ -1,0 +1,258 @@
+Imports System.IO
+Imports NTFSSecurityManagementSuiteCommon
+
+Namespace NtfsSecurityReports
+''' <summary>
+''' The Grant wizard's steps, as its C# twin (frmGrantPermissionWizard) runs them, on this
+''' designer's controls: 1 shared folders (grdFolders), 2 accounts (grdSelectedAccounts),
+''' 3 permissions (pnlPermissions), 4 assignment rules (pnlApplyRules), 5 run now or later
+''' (pnlReportName), 6 summary (fraSummary). cmdOK is Back and cmdCancel is Next/Finish. Finish
+''' fills the selection the main window hands to PermissionAnalyser.Collect("GrantRules").
+''' </summary>
+Partial Friend Class GrantPermissionWizard
+    Inherits System.Windows.Forms.Form
+
+    Private _currentStep As Short
+    Private _finalStep As Short
+    Private _isFinished As Boolean
+
+    Private Sub GrantPermissionWizard_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+        Try
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                GObj_DataHandler.CheckDb("Enumerator")
+                GObj_DataHandler.CheckDb("ViewReport")
+                GObj_DataHandler.CheckDb("Permission Manager")
+            Else
+                GObj_DataHandler.CheckSQLDBTables("Enumerator")
+                GObj_DataHandler.CheckSQLDBTables("ViewReport")
+                GObj_DataHandler.CheckSQLDBTables("Permission Manager")
+            End If
+            If _permissionInfo Is Nothing Then _permissionInfo = New PermissionManagerinfo
+            _permissionInfo.ReportKey = REPORT_ID
+            If grdFolders.Columns.Count = 0 Then
+                grdFolders.Columns.Add("SharedFolder", "Shared Folder/File")
+                grdFolders.AllowUserToAddRows = False
+            End If
+            If grdSelectedAccounts.Columns.Count = 0 Then
+                grdSelectedAccounts.Columns.Add("Account", "Account Name")
+                grdSelectedAccounts.Columns.Add("Type", "Account Type")
+                grdSelectedAccounts.AllowUserToAddRows = False
+            End If
+            ReportHelpers.LoadSavedAccountProfiles(AccountComboBox)
+            NoInheritRadioButton.Checked = True
+            WriteRadioButton.Checked = True
+            Me.Text = "Grant Permissions Wizard"
+            cmdOK.Text = "&Back"
+            cmdCancel.Text = "&Next"
+            cmdOK.Enabled = False
+            cmdCancel.Enabled = True
+            _finalStep = 6
+            _currentStep = 1
+            ShowStep()
+        Catch ex As Exception
+            WriteToLog(Err.Number, Err.Description, _wizardFormKey, "frmPowerSearch_Load")
+        End Try
+    End Sub
+
+    Private Sub GrantPermissionWizard_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
+        If Not _isFinished AndAlso _permissionInfo IsNot Nothing AndAlso _permissionInfo.IsDialogCancelled Then
+            If MessageBox.Show("Are you sure you want to close the Grant Permissions wizard?", mVariables.GStr_MsgCap, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.No Then
+                e.Cancel = True
+            End If
+        End If
+    End Sub
+
+    Private Sub GrantPermissionWizard_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        IsInputAlreadyGiven = False
+    End Sub
+
+    Private Sub cmdClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdClose.Click
+        If _permissionInfo IsNot Nothing Then _permissionInfo.IsDialogCancelled = True
+        Me.Close()
+    End Sub
+
+    Private Sub BackButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
+        If _currentStep > 1 Then _currentStep = _currentStep - 1S
+        cmdOK.Enabled = (_currentStep > 1)
+        cmdCancel.Text = "&Next"
+        ShowStep()
+    End Sub
+
+    ''' <summary>Next: the current step is checked first; Finish on the last step.</summary>
+    Private Sub NextButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
+        Try
+            If cmdCancel.Text = "&Finish" Then
+                FinishWizard()
+                Exit Sub
+            End If
+            If _currentStep = 1 And grdFolders.Rows.Count = 0 Then
+                MsgBox("Add at least one shared folder/file", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
+                Exit Sub
+            ElseIf _currentStep = 2 And grdSelectedAccounts.Rows.Count = 0 Then
+                MsgBox("Add at least one account for granting permission", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
+                Exit Sub
+            ElseIf _currentStep = 3 Then
+                If CheckedPermissions().Count = 0 Then
+                    MsgBox("Select at least one permission for granting permission", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
+                    Exit Sub
+                End If
+                If Not (NoInheritRadioButton.Checked Or InheritRadioButton.Checked) Then
+                    MsgBox("Select at least one access control type", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
+                    Exit Sub
+                End If
+            ElseIf _currentStep = 4 Then
+                If Not (AllowRadioButton.Checked Or WriteRadioButton.Checked) Then
+                    MsgBox("Select at least one assignment rule from the list", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
+                    Exit Sub
+                End If
+                If RecursiveCheckBox.Checked And DenyRadioButton.Checked And Not (CustomRadioButton.Checked Or EveryoneRadioButton.Checked) Then
+                    MsgBox("Select at least one option to block inheritance", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
+                    Exit Sub
+                End If
+            End If
+            If _currentStep < _finalStep Then _currentStep = _currentStep + 1S
+            cmdOK.Enabled = True
+            ShowStep()
+        Catch ex As Exception
+            WriteToLog(Err.Number, Err.Description, _wizardFormKey, "cmdCancel_Click")
+        End Try
+    End Sub
+
+    ''' <summary>Shows the panel of the current step; the summary is written on the last one.</summary>
+    Private Sub ShowStep()
+        Dim objPanels() As Control = {pnlFolders, pnlAccountsSelection, DetailsPanel, OptionsPanel, pnlReportName, fraSummary}
+        For intIndex As Integer = 0 To objPanels.Length - 1
+            objPanels(intIndex).Visible = (intIndex = _currentStep - 1)
+        Next
+        objPanels(_currentStep - 1).BringToFront()
+        ProgressPanel.Visible = False
+        If _currentStep = _finalStep Then
+            LoadSummary()
+            cmdCancel.Text = "&Finish"
+        End If
+    End Sub
+
+    Private Function CheckedPermissions() As List(Of String)
+        Dim lstPermissions As New List(Of String)
+        For Each objNode As TreeNode In FolderTree.Nodes
+            AddCheckedNodes(objNode, lstPermissions)
+        Next
+        Return lstPermissions
+    End Function
+
+    Private Sub AddCheckedNodes(ByVal objNode As TreeNode, ByVal lstTexts As List(Of String))
+        If objNode.Checked Then lstTexts.Add(objNode.Text)
+        For Each objChild As TreeNode In objNode.Nodes
+            AddCheckedNodes(objChild, lstTexts)
+        Next
+    End Sub
+
+    Private Function GridColumnValues(ByVal objGrid As DataGridView) As List(Of String)
+        Dim lstValues As New List(Of String)
+        For Each objRow As DataGridViewRow In objGrid.Rows
+            If Not objRow.IsNewRow AndAlso Not ISEmpty(objRow.Cells(0).Value & "") Then lstValues.Add(Trim(objRow.Cells(0).Value))
+        Next
+        Return lstValues
+    End Function
+
+    ''' <summary>The choices in the order of the steps, before Finish.</summary>
+    Private Sub LoadSummary()
+        OptionsTextBox.Clear()
+        ReportHelpers.MakeBold("Shared folder(s)/file(s):" & vbCrLf, OptionsTextBox)
+        For Each strFolder As String In GridColumnValues(grdFolders)
+            ReportHelpers.MakeNormal(Space(1) & strFolder & vbCrLf, OptionsTextBox)
+        Next
+        ReportHelpers.MakeBold(vbCrLf & "Accounts:" & vbCrLf, OptionsTextBox)
+        For Each strAccount As String In GridColumnValues(grdSelectedAccounts)
+            ReportHelpers.MakeNormal(Space(1) & strAccount & vbCrLf, OptionsTextBox)
+        Next
+        ReportHelpers.MakeBold(vbCrLf & "Permissions:" & vbCrLf, OptionsTextBox)
+        ReportHelpers.MakeNormal(Space(1) & String.Join(", ", CheckedPermissions()) & vbCrLf, OptionsTextBox)
+        ReportHelpers.MakeBold(vbCrLf & "Access Control Type:" & vbCrLf, OptionsTextBox)
+        ReportHelpers.MakeNormal(IIf(InheritRadioButton.Checked, "Deny", "Allow") & vbCrLf, OptionsTextBox)
+        ReportHelpers.MakeBold(vbCrLf & "Apply to:" & vbCrLf, OptionsTextBox)
+        ReportHelpers.MakeNormal(Space(1) & ScopeComboBox.Text & vbCrLf, OptionsTextBox)
+    End Sub
+
+    ''' <summary>
+    ''' Finish: the selection object gets the folders, accounts, permissions, access type, scope and
+    ''' the assignment and inheritance rules, and the run is no longer cancelled.
+    ''' </summary>
+    Private Sub FinishWizard()
+        With _permissionInfo
+            .SharedFolderList = GridColumnValues(grdFolders)
+            .SelectedAccounts = GridColumnValues(grdSelectedAccounts)
+            .ApplyPermissions = CheckedPermissions()
+            .SelectedAceTypes = IIf(InheritRadioButton.Checked, "Deny", "Allow")
+            .SelectedAceTypeList = New List(Of String) From {.SelectedAceTypes}
+            .SelectedApplyonto = ScopeComboBox.Text
+            .ApplyImmediate = ApplyToSubfoldersCheckBox.Checked
+            .ResetAllPermissions = AllowRadioButton.Checked
+            .ResetExistAccPermissions = WriteRadioButton.Checked And OwnerRadioButton.Checked
+            .AddwithExistAccPermissions = WriteRadioButton.Checked And Not OwnerRadioButton.Checked
+            .RemoveChildExplicity = EnableCheckBox.Checked
+            .IncludeDescendants = ShowHiddenCheckBox.Checked
+            .AllowInheritance = RecursiveCheckBox.Checked And ReadRadioButton.Checked
+            .CopyInheritance = RecursiveCheckBox.Checked And DenyRadioButton.Checked And CustomRadioButton.Checked
+            .RemoveInheritance = RecursiveCheckBox.Checked And DenyRadioButton.Checked And EveryoneRadioButton.Checked
+            .SearchReportName = SearchReportName
+            .IsDialogCancelled = False
+        End With
+        _isFinished = True
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.Close()
+    End Sub
+
+    ''' <summary>Adds the typed UNC path of a shared folder or file (evaluation: five folders).</summary>
+    Private Sub cmdAddFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAddFolder.Click
+        Dim strFolder As String = Trim(txtFolderPath.Text)
+        If Microsoft.VisualBasic.Right(strFolder, 1) = "\" Then strFolder = Mid(strFolder, 1, Len(strFolder) - 1)
+        If ReportHelpers.IsValidUNCPath(strFolder) = False Then
+            MsgBox("The shared folder/file UNC path is incorrect.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
+            Exit Sub
+        End If
+        If ReportHelpers.ListItemPresentBR(grdFolders, strFolder) Then
+            MsgBox("The specified shared folder/file UNC path already exists in the list.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
+            Exit Sub
+        End If
+        If gFennodexEvalType = FENNODEXEvalType.Evaluation And grdFolders.Rows.Count >= 5 Then
+            MsgBox("The Evaluation version only allows to use 5 shared folders", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
+            Exit Sub
+        End If
+        If Directory.Exists(strFolder) = False And File.Exists(strFolder) = False Then
+            MsgBox("Unable to access """ & strFolder & """", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
+            Exit Sub
+        End If
+        grdFolders.Rows.Add(strFolder)
+        txtFolderPath.Text = vbNullString
+    End Sub
+
+    Private Sub txtFolderPath_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtFolderPath.TextChanged
+        cmdAddFolder.Enabled = (Len(Trim(txtFolderPath.Text)) > 0)
+    End Sub
+
+    Private Sub RemoveFolderButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveButton.Click
+        For Each objRow As DataGridViewRow In grdFolders.SelectedRows
+            If Not objRow.IsNewRow Then grdFolders.Rows.Remove(objRow)
+        Next
+    End Sub
+
+    ''' <summary>Adds a typed account (domain\account) to the accounts grid.</summary>
+    Private Sub AddAccountButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BrowseButton.Click
+        Dim strAccount As String = Trim(AccountFilterTextBox.Text)
+        If InStr(strAccount, "\") < 2 Or Microsoft.VisualBasic.Right(strAccount, 1) = "\" Then
+            MessageBox.Show("Enter a valid account name in domain \account name format.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Exit Sub
+        End If
+        If Not ReportHelpers.ListItemPresentBR(grdSelectedAccounts, strAccount) Then grdSelectedAccounts.Rows.Add(strAccount, "User/Group")
+        AccountFilterTextBox.Text = String.Empty
+    End Sub
+
+    Private Sub RemoveAccountButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MoveDownButton.Click
+        For Each objRow As DataGridViewRow In grdSelectedAccounts.SelectedRows
+            If Not objRow.IsNewRow Then grdSelectedAccounts.Rows.Remove(objRow)
+        Next
+    End Sub
+
+End Class
+End Namespace
