@@ -32,11 +32,15 @@ Partial Friend Class GrantPermissionWizard
             If grdFolders.Columns.Count = 0 Then
                 grdFolders.Columns.Add("SharedFolder", "Shared Folder/File")
                 grdFolders.AllowUserToAddRows = False
+                grdFolders.Rows.Add(AddFolderLinkText)
+                grdFolders.Rows(0).Cells(0).Style.ForeColor = Color.Blue
             End If
             If grdSelectedAccounts.Columns.Count = 0 Then
                 grdSelectedAccounts.Columns.Add("Account", "Account Name")
                 grdSelectedAccounts.Columns.Add("Type", "Account Type")
                 grdSelectedAccounts.AllowUserToAddRows = False
+                grdSelectedAccounts.Rows.Add(AddAccountLinkText, "")
+                grdSelectedAccounts.Rows(0).Cells(0).Style.ForeColor = Color.Blue
             End If
             ReportHelpers.LoadSavedAccountProfiles(AccountComboBox)
             NoInheritRadioButton.Checked = True
@@ -85,10 +89,10 @@ Partial Friend Class GrantPermissionWizard
                 FinishWizard()
                 Exit Sub
             End If
-            If _currentStep = 1 And grdFolders.Rows.Count = 0 Then
+            If _currentStep = 1 And GridColumnValues(grdFolders).Count = 0 Then
                 MsgBox("Add at least one shared folder/file", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
                 Exit Sub
-            ElseIf _currentStep = 2 And grdSelectedAccounts.Rows.Count = 0 Then
+            ElseIf _currentStep = 2 And GridColumnValues(grdSelectedAccounts).Count = 0 Then
                 MsgBox("Add at least one account for granting permission", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
                 Exit Sub
             ElseIf _currentStep = 3 Then
@@ -150,7 +154,7 @@ Partial Friend Class GrantPermissionWizard
     Private Function GridColumnValues(ByVal objGrid As DataGridView) As List(Of String)
         Dim lstValues As New List(Of String)
         For Each objRow As DataGridViewRow In objGrid.Rows
-            If Not objRow.IsNewRow AndAlso Not ISEmpty(objRow.Cells(0).Value & "") Then lstValues.Add(Trim(objRow.Cells(0).Value))
+            If Not objRow.IsNewRow AndAlso Not ISEmpty(objRow.Cells(0).Value & "") AndAlso Not CStr(objRow.Cells(0).Value).StartsWith("Click here") Then lstValues.Add(Trim(objRow.Cells(0).Value))
         Next
         Return lstValues
     End Function
@@ -215,7 +219,7 @@ Partial Friend Class GrantPermissionWizard
             MsgBox("The specified shared folder/file UNC path already exists in the list.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
             Exit Sub
         End If
-        If gFennodexEvalType = FENNODEXEvalType.Evaluation And grdFolders.Rows.Count >= 5 Then
+        If gFennodexEvalType = FENNODEXEvalType.Evaluation And GridColumnValues(grdFolders).Count >= 5 Then
             MsgBox("The Evaluation version only allows to use 5 shared folders", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
             Exit Sub
         End If
@@ -231,26 +235,68 @@ Partial Friend Class GrantPermissionWizard
         cmdAddFolder.Enabled = (Len(Trim(txtFolderPath.Text)) > 0)
     End Sub
 
-    Private Sub RemoveFolderButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveButton.Click
-        For Each objRow As DataGridViewRow In grdFolders.SelectedRows
-            If Not objRow.IsNewRow Then grdFolders.Rows.Remove(objRow)
-        Next
+    Private Const AddFolderLinkText As String = "Click here to add shared folder"
+    Private Const AddAccountLinkText As String = "Click here to add accounts"
+
+    ''' <summary>The folder grid's link row opens the share picker; the chosen shares are added.</summary>
+    Private Sub grdFolders_CellClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles grdFolders.CellClick
+        If e.RowIndex < 0 OrElse CStr(grdFolders.Rows(e.RowIndex).Cells(0).Value & "") <> AddFolderLinkText Then Exit Sub
+        Try
+            If _searchInfo Is Nothing Then _searchInfo = New SearchInfo
+            _searchInfo.ReportID = REPORT_ID
+            _searchInfo.IsPermissionsReport = True
+            _searchInfo.ReferenceGridView = grdFolders
+            _searchInfo.EnumObjectType = "Reports-Enumeration-Shares"
+            Dim objSharesByServer As New NTFSSECURITYMANAGEMENTSUITE.frmShareFolderSelection
+            objSharesByServer.OBJReportInfo = _searchInfo
+            If objSharesByServer.ShowDialog() = System.Windows.Forms.DialogResult.OK AndAlso objSharesByServer.colSharedFoldersInfo IsNot Nothing Then
+                For Each objFolderInfo As SharedFolderInfo In objSharesByServer.colSharedFoldersInfo
+                    If Not ReportHelpers.ListItemPresentBR(grdFolders, objFolderInfo.SharedFolderName) Then
+                        If gFennodexEvalType = FENNODEXEvalType.Evaluation And GridColumnValues(grdFolders).Count >= 5 Then
+                            MsgBox("The Evaluation version only allows to use 5 shared folders", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
+                            Exit For
+                        End If
+                        grdFolders.Rows.Add(objFolderInfo.SharedFolderName)
+                    End If
+                Next
+            End If
+        Catch ex As Exception
+            WriteToLog(Err.Number, Err.Description, _wizardFormKey, "AddServer_Click")
+        End Try
     End Sub
 
-    ''' <summary>Adds a typed account (domain\account) to the accounts grid.</summary>
-    Private Sub AddAccountButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BrowseButton.Click
-        Dim strAccount As String = Trim(AccountFilterTextBox.Text)
-        If InStr(strAccount, "\") < 2 Or Microsoft.VisualBasic.Right(strAccount, 1) = "\" Then
-            MessageBox.Show("Enter a valid account name in domain \account name format.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-            Exit Sub
+    ''' <summary>
+    ''' The accounts grid's link row opens the account picker; its checked account nodes (tag
+    ''' "*$^&amp;@type") are added with their type.
+    ''' </summary>
+    Private Sub grdSelectedAccounts_CellClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles grdSelectedAccounts.CellClick
+        If e.RowIndex < 0 OrElse CStr(grdSelectedAccounts.Rows(e.RowIndex).Cells(0).Value & "") <> AddAccountLinkText Then Exit Sub
+        Try
+            Dim objAccLoadDlg As New NTFSSECURITYMANAGEMENTSUITE.frmAccLoadDlg()
+            If objAccLoadDlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                Dim objTree As TreeView = IIf(objAccLoadDlg.FileServerTabs.SelectedIndex = 0, objAccLoadDlg.tvwUserListServers, objAccLoadDlg.ScanProfilesTree)
+                For Each objNode As TreeNode In objTree.Nodes
+                    AddCheckedAccountNodes(objNode)
+                Next
+            End If
+        Catch ex As Exception
+            WriteToLog(Err.Number, Err.Description, _wizardFormKey, "cmdBrowse_Click")
+        End Try
+    End Sub
+
+    Private Sub AddCheckedAccountNodes(ByVal objNode As TreeNode)
+        Dim strTag As String = CStr(objNode.Tag & "")
+        If (objNode.Checked Or objNode.ImageKey = "checked1") And strTag.StartsWith("*$^&@") Then
+            If Not ReportHelpers.ListItemPresentBR(grdSelectedAccounts, objNode.Text) Then grdSelectedAccounts.Rows.Add(objNode.Text, strTag.Replace("*$^&@", "").Trim())
         End If
-        If Not ReportHelpers.ListItemPresentBR(grdSelectedAccounts, strAccount) Then grdSelectedAccounts.Rows.Add(strAccount, "User/Group")
-        AccountFilterTextBox.Text = String.Empty
+        For Each objChild As TreeNode In objNode.Nodes
+            AddCheckedAccountNodes(objChild)
+        Next
     End Sub
 
     Private Sub RemoveAccountButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MoveDownButton.Click
         For Each objRow As DataGridViewRow In grdSelectedAccounts.SelectedRows
-            If Not objRow.IsNewRow Then grdSelectedAccounts.Rows.Remove(objRow)
+            If Not objRow.IsNewRow AndAlso CStr(objRow.Cells(0).Value & "") <> AddAccountLinkText Then grdSelectedAccounts.Rows.Remove(objRow)
         Next
     End Sub
 
