@@ -44,6 +44,7 @@ Partial Friend Class GrantPermissionWizard
             End If
             ReportHelpers.LoadSavedAccountProfiles(AccountComboBox)
             NoInheritRadioButton.Checked = True
+            ScopeComboBox.Text = "This folder, subfolders and files"
             WriteRadioButton.Checked = True
             Me.Text = "Grant Permissions Wizard"
             cmdOK.Text = "&Back"
