@@ -17,7 +17,7 @@ Partial Module ReportHelpers
             Case "Weekly" : objTrigger.ScheduleRunType = PelveraTaskScheduler.ScheduleTaskRunType.Weekly
             Case Else : objTrigger.ScheduleRunType = PelveraTaskScheduler.ScheduleTaskRunType.Once
         End Select
-        Dim objAction As New PelveraTaskScheduler.ScheduleTaskAction With {.ActionType = PelveraTaskScheduler.ScheduleTaskActionType.StartProgram, .ScheduleTaskRunnerAbsolutePath = Application.StartupPath & "\FolderPermissionReports.exe", .ScheduleTaskRunnerArguments = strTaskName}
+        Dim objAction As New PelveraTaskScheduler.ScheduleTaskAction With {.ActionType = PelveraTaskScheduler.ScheduleTaskActionType.StartProgram, .ScheduleTaskRunnerAbsolutePath = Application.StartupPath & "\" & mGlob.SCHEDULER_NAME, .ScheduleTaskRunnerArguments = strTaskName}
         Dim objSettings As New PelveraTaskScheduler.ScheduleTaskSettings With {.ScheduleTaskName = strTaskName, .UserName = strRunAs, .Password = strPassword, .EnableSchedule = True, _
             .Triggers = New List(Of PelveraTaskScheduler.ScheduleTrigger) From {objTrigger}, .Actions = New List(Of PelveraTaskScheduler.ScheduleTaskAction) From {objAction}}
         Dim strError As String = String.Empty

@@ -334,7 +334,7 @@ Partial Friend Class RevokePermissionWizard
         End Select
         Dim objAction As New PelveraTaskScheduler.ScheduleTaskAction
         objAction.ActionType = PelveraTaskScheduler.ScheduleTaskActionType.StartProgram
-        objAction.ScheduleTaskRunnerAbsolutePath = Application.StartupPath & "\NTFSSecurityManagementSuiteSchedule.exe"
+        objAction.ScheduleTaskRunnerAbsolutePath = Application.StartupPath & "\" & mGlob.MANAGER_SCHEDULER_NAME
         objAction.ScheduleTaskRunnerArguments = _credentials.m_strTaskName
         Dim objSettings As New PelveraTaskScheduler.ScheduleTaskSettings
         objSettings.ScheduleTaskName = _credentials.m_strTaskName
