@@ -84,7 +84,7 @@ Partial Public Class frmApplyCAP
         ' TVWMyNetwork. Passing False as blnIsCanelled lets rows be added to FolderGrid. This must
         ' run before the browser reference is cleared on the next line, because the tree is read
         ' from that form.
-        CollectSelectedShares(IIf(My.Forms.frmEnterpriseWithShares.tcEnterprise.SelectedIndex = 0, My.Forms.frmEnterpriseWithShares.tvwEnterprise, My.Forms.frmEnterpriseWithShares.TVWMyNetwork), False, blnIsDomainNameEmpty)
+        CollectSelectedShares(IIf(My.Forms.frmEnterpriseWithShares.MainTabs.SelectedIndex = 0, My.Forms.frmEnterpriseWithShares.tvwEnterprise, My.Forms.frmEnterpriseWithShares.ReportTreeView), False, blnIsDomainNameEmpty)
         My.Forms.frmEnterpriseWithShares = Nothing
         '*******************************************************************
         ' Purpose : Call the function to add the collected shares to the treeview
@@ -561,5 +561,22 @@ Partial Public Class frmApplyCAP
         larrstrShares = Nothing
 
     End Sub
+    ''' <summary>Carries a share and its domain to the grid's thread, where its row (share, domain, "Remove" link) is added.</summary>
+    Private Class ShareRowContext
+        Public GStr_DomainName As String
+        Public GStr_ShareName As String
+        Public GObj_Listview As DataGridView
+        Public Sub UpdateListview()
+            Dim intRow As Integer = GObj_Listview.Rows.Add()
+            GObj_Listview.Rows(intRow).Cells(0).Value = GStr_ShareName
+            GObj_Listview.Rows(intRow).Cells(1).Value = GStr_DomainName
+            GObj_Listview.Rows(intRow).Cells(2).Value = "Remove"
+            GObj_Listview.Rows(intRow).Cells(2).Style.ForeColor = Color.Blue
+            GObj_Listview.Rows(intRow).Cells(2).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
+        End Sub
+        Public Sub AddsharelistViewfromprofile()
+            UpdateListview()
+        End Sub
+    End Class
 End Class
 End Namespace
