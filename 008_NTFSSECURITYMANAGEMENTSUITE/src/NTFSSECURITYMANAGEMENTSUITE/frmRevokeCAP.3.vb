@@ -507,13 +507,13 @@ ErrHand:
         _searchInfo.OperationMode = True
 
         _searchInfo.ReportName = PermissionInfo.ReportKey
-        _searchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.SimpleTrusteeSearch
+        _searchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
 
         'Setting the enum object Type for searching for based on User's AD account or Host Based
         If PermissionInfo.ReportKey = "Report213" Or PermissionInfo.ReportKey = "Report222" Or PermissionInfo.ReportKey = "Report211" Or PermissionInfo.ReportKey = "Report213" Or PermissionInfo.ReportKey = "Report214" Then
-            _searchInfo.EnumObjectType = SearchInfo.ObjectinheritanceTypeEnum.UserAndGroups
+            _searchInfo.EnumObjectType = 1
         Else
-            _searchInfo.EnumObjectType = SearchInfo.ObjectinheritanceTypeEnum.HostInputBased
+            _searchInfo.EnumObjectType = 2
         End If
 
         My.Forms.frmEnterpriseWithShares.gobjReportInfo = _searchInfo
@@ -533,7 +533,7 @@ ErrHand:
 
         ' IIf evaluates both arguments. The tree on the first tab is used when that tab is
         ' selected; otherwise the trustee tree is used.
-        Call CollectSelectedShares(IIf(My.Forms.frmEnterpriseWithShares.tbEnterprise_Trustee.SelectedIndex = 0, My.Forms.frmEnterpriseWithShares.tvwEnterprise, My.Forms.frmEnterpriseWithShares.tvwEnterprise_Trustee), False, blnAccessPath)
+        Call CollectSelectedShares(IIf(My.Forms.frmEnterpriseWithShares.MainTabs.SelectedIndex = 0, My.Forms.frmEnterpriseWithShares.tvwEnterprise, My.Forms.frmEnterpriseWithShares.ReportTreeView), False, blnAccessPath)
         My.Forms.frmEnterpriseWithShares = Nothing
 
 

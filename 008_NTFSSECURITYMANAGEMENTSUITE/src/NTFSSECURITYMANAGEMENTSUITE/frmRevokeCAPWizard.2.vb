@@ -201,7 +201,7 @@ Err_Renamed:
             RefreshButton.Enabled = Not (Len(Trim(SearchTextBox.Text)) = 0)
         End Sub
 
-        Private Sub ShowSummaryStep(ByVal sender As Object, ByVal e As System.EventArgs) Handles SummaryTabPage2.Enter
+        Private Sub ShowSummaryStep(ByVal sender As Object, ByVal e As System.EventArgs) Handles ResultsTabPage.Enter
             ' TemplateExists returns True only when the name is still unused, so this branch runs
             ' when the name is taken or the lookup failed. It is skipped when a saved search is
             ' loaded or the name is blank, and the user is sent back to tab 3.
@@ -373,7 +373,7 @@ Err_Renamed:
             AddButton.Enabled = True
         End Sub
 
-        Private Sub ValidateFolderPageNext(ByVal sender As Object, ByVal e As System.EventArgs) Handles ReportTabPage2.Enter
+        Private Sub ValidateFolderPageNext(ByVal sender As Object, ByVal e As System.EventArgs) Handles ScopeTabPage.Enter
             Dim blnDuplicate As Boolean
             Dim intRowCount As Integer
             Dim intIndex As Integer
@@ -449,7 +449,7 @@ Err_Renamed:
             End Try
         End Sub
 
-        Private Sub ShowPolicyStep(ByVal sender As Object, ByVal e As System.EventArgs) Handles PermissionsTabPage.Enter
+        Private Sub ShowPolicyStep(ByVal sender As Object, ByVal e As System.EventArgs) Handles ReportTabPage.Enter
             Dim blnDuplicate As Boolean
             Dim intRowCount As Integer
             Dim intIndex As Integer
@@ -495,7 +495,7 @@ Err_Renamed:
             End Try
         End Sub
 
-        Private Sub ShowOptionStep(ByVal sender As Object, ByVal e As System.EventArgs) Handles SharePathTabPage.Enter
+        Private Sub ShowOptionStep(ByVal sender As Object, ByVal e As System.EventArgs) Handles IntroTabPage.Enter
             ' One of the two options must be chosen before the share list can be configured.
             If Not ManualRadioButton.Checked And Not ModeRadioButton.Checked Then
                 MsgBox("Select a RevokeCAP option", MsgBoxStyle.Information, GStr_MsgCap)
@@ -512,7 +512,7 @@ Err_Renamed:
             PermissionGrid.ClearSelection()
         End Sub
 
-        Private Sub ResetToOptionsStep(ByVal sender As Object, ByVal e As System.EventArgs) Handles RevokeTypeTabPage.Enter
+        Private Sub ResetToOptionsStep(ByVal sender As Object, ByVal e As System.EventArgs) Handles ConfirmTabPage.Enter
             FinishButton.Text = "&Next"
             ' Back is disabled on the first tab.
             BackButton.Enabled = False

@@ -24,7 +24,7 @@ Partial Public Class frmRevokeCAP
         Dim getRecordSet As Boolean = False
 
         Try
-            If ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 'Establish Connection
                 ReportHelpers.DeleteTableRows("tblRevokeCAPSearchReports", GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(TaskName))
                 objConnection = CreateObject("ADODB.Connection")
@@ -38,7 +38,7 @@ Partial Public Class frmRevokeCAP
             End If
 
             If getConn = True Then
-                If ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRecordset = CreateObject("ADODB.Recordset")
                     ' The condition 1=2 returns no rows. The recordset opens with the table's
                     ' columns only, ready for AddNew, and no existing data is read.
@@ -56,14 +56,14 @@ Partial Public Class frmRevokeCAP
                         objRecordset("ShareProfile") = Shareprofile
                         objRecordset.Update()
                     End If
-                    If ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(objRecordset, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(objRecordset)
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objConnection)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objConnection)
@@ -95,14 +95,14 @@ Partial Public Class frmRevokeCAP
         If cboCentralPolicies.Items.Count = 0 Then Exit Sub
         ' If the backend is neither Access nor SQL Server, no branch runs, getConnection stays
         ' False and nothing is written.
-        If ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConnection = CreateObject("ADODB.Connection")
             ' Existing rows for this task are deleted before the insert, so saving a task again
             ' replaces its policy list instead of adding to it. The delete runs before the
             ' connection below is opened.
             ReportHelpers.DeleteTableRows("tblRevokeCentralPolicyDetails", DB, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReportName))
             getConnection = ReportHelpers.OpenConnection(objConnection, DB)
-        ElseIf ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_SQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ' On SQL Server, table names are prefixed with sResName. The same prefix must be used
             ' in the delete, the insert and any query that reads the rows back.
             ReportHelpers.ZapSQLTable("[" & sResName & "tblRevokeCentralPolicyDetails]", DB, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReportName))
@@ -110,10 +110,10 @@ Partial Public Class frmRevokeCAP
         End If
 
         If getConnection = True Then
-            If ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 RecordSet = CreateObject("ADODB.Recordset")
                 getRecordSet = ReportHelpers.OpenRecordSet(RecordSet, "Select * from [tblRevokeCentralPolicyDetails] where 1=2", objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-            ElseIf ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_SQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 getRecordSet = OpenRecordsetEx(objConnection, RecordSet, "Select * from [" & sResName & "tblRevokeCentralPolicyDetails] where 1=2")
             End If
             If getRecordSet = True Then
@@ -127,13 +127,13 @@ Partial Public Class frmRevokeCAP
                     RecordSet("Selected Policy").Value = SelectedPolicy
                     RecordSet.Update()
                 Next
-                If ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(RecordSet, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(RecordSet)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(objConnection)
             Else
                 ReportHelpers.CloseDBConnectionEx(objConnection)
@@ -159,22 +159,22 @@ Partial Public Class frmRevokeCAP
         Dim getRecordSet As Boolean = False
         If grdObj Is Nothing Then Exit Sub
         If grdObj.Rows.Count = 0 Then Exit Sub
-        If ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConnection = CreateObject("ADODB.Connection")
             ' Previous folder rows for this task are deleted first, so a re-save replaces the
             ' list.
             ReportHelpers.DeleteTableRows("tblRevokeCAPSharedFoldersList", DB, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReportName))
             getConnection = ReportHelpers.OpenConnection(objConnection, DB)
-        ElseIf ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_SQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ReportHelpers.ZapSQLTable("[" & sResName & "tblRevokeCAPSharedFoldersList]", DB, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReportName))
             getConnection = ReportHelpers.OpenDBConnectionEx(objConnection, DB)
         End If
 
         If getConnection = True Then
-            If ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 RecordSet = CreateObject("ADODB.Recordset")
                 getRecordSet = ReportHelpers.OpenRecordSet(RecordSet, "Select * from [tblRevokeCAPSharedFoldersList] where 1=2", objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-            ElseIf ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_SQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 getRecordSet = OpenRecordsetEx(objConnection, RecordSet, "Select * from [" & sResName & "tblRevokeCAPSharedFoldersList] where 1=2")
             End If
             If getRecordSet = True Then
@@ -205,13 +205,13 @@ Partial Public Class frmRevokeCAP
                     RecordSet("DomainName").Value = DomFolderName
                     RecordSet.Update()
                 Next
-                If ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(RecordSet, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(RecordSet)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(objConnection)
             Else
                 ReportHelpers.CloseDBConnectionEx(objConnection)
@@ -235,7 +235,7 @@ Partial Public Class frmRevokeCAP
 
 
         Try
-            If ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 'Establish Connection
                 ReportHelpers.DeleteTableRows("tblRevokeCAPOptions", GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(TaskName))
                 objConnection = CreateObject("ADODB.Connection")
@@ -247,7 +247,7 @@ Partial Public Class frmRevokeCAP
             End If
 
             If getConn = True Then
-                If ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRecordset = CreateObject("ADODB.Recordset")
                     getRecordSet = ReportHelpers.OpenRecordSet(objRecordset, "Select * from [tblRevokeCAPOptions] where 1=2", objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 Else
@@ -266,14 +266,14 @@ Partial Public Class frmRevokeCAP
                         objRecordset("RevokeSpecifiedCAP") = tRevokeSpecifiedcap
                         objRecordset.Update()
                     End If
-                    If ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(objRecordset, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(objRecordset)
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objConnection)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objConnection)
@@ -358,25 +358,25 @@ Partial Public Class frmRevokeCAP
         ' step fails.
         ReportHelpers.LockWindowUpdate(Ws.ToInt32)
 
-        If ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConnection = CreateObject("ADODB.Connection")
             getConnection = ReportHelpers.OpenConnection(objConnection, GObj_DataHandler.DbName("Permission Manager"))
 
-        ElseIf ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_SQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             getConnection = ReportHelpers.OpenDBConnectionEx(objConnection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             sResName = GObj_DataHandler.GetTableResName("Permission Manager")
 
         End If
 
         If getConnection = True Then
-            If ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objSelectedCAPRecordset = CreateObject("ADODB.Recordset")
                 ' The task name is inserted into the SQL text through Quotes, not passed as a
                 ' parameter.
                 strsql = "Select * from [tblRevokeCentralPolicyDetails] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReportName)
                 getResordset = ReportHelpers.OpenRecordSet(objSelectedCAPRecordset, strsql, objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
 
-            ElseIf ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_SQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 strsql = "Select * from [" & sResName & "tblRevokeCentralPolicyDetails] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReportName)
                 getResordset = OpenRecordsetEx(objConnection, objSelectedCAPRecordset, strsql)
@@ -399,14 +399,14 @@ Partial Public Class frmRevokeCAP
                     objSelectedCAPRecordset.MoveNext()
                 Loop
 
-                If ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(objSelectedCAPRecordset, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(objSelectedCAPRecordset)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(objConnection)
             Else
                 ReportHelpers.CloseDBConnectionEx(objConnection)

@@ -180,7 +180,7 @@ Partial Public Class frmRevokeCAP
 
 #Region "Import Files"
 
-    Private Sub ImportFileClick(ByVal sender As Object, ByVal e As EventArgs) Handles ImportButton.Click
+    Private Sub ImportFileClick(ByVal sender As Object, ByVal e As EventArgs) Handles HelpButton.Click
         ' Any error here is logged under the name btnImport_Click.
         On Error GoTo ErrImport
         My.Forms.MainForm.dlgOpenFile.FileName = ""
@@ -359,15 +359,15 @@ ErrImport:
         Dim intReportName As Short
         ' REPORT_ID such as "Report123" becomes 123. Text that does not convert to a Short throws
         ' here, and this method has no handler.
-        intReportName = Replace(REPORT_ID, "Report", "")
+        intReportName = Replace(ReportHelpers.REPORT_ID, "Report", "")
         ' Only reports numbered below 220 read host lists and collect credentials.
         If intReportName < 220 Then
             Dim lstDomains As New List(Of String)
-            LoadHostNames(REPORT_ID, lstDomains)
+            LoadHostNames(ReportHelpers.REPORT_ID, lstDomains)
             Cursor.Current = Cursors.WaitCursor
             ' Credentials are gathered only when at least one stored host has no status row for
             ' this report. An empty host list skips this step.
-            If AnyReportMissing(lstDomains, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = ConnectionType.REGISTRY, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) Then
+            If AnyReportMissing(lstDomains, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) Then
                 CollectDomainCredentials(lstDomains)
             End If
             Cursor.Current = Cursors.Default
@@ -378,7 +378,7 @@ ErrImport:
     Private Sub CollectDomainCredentials(ByVal lstComputerNames As List(Of String))
         Dim strComputerNames As String() = Nothing
 
-        Dim objEnumerator As Enumerator
+        Dim objEnumerator As NTFSChangeAuditorAnalyser.Enumerator
 
         Dim lstDomainNames As List(Of DomainUserNameandPasswordInfo)
 
@@ -388,7 +388,7 @@ ErrImport:
         GObj_DataHandler.GStr_Resource = "Reports"
         GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
 
-        objEnumerator = New Enumerator
+        objEnumerator = New NTFSChangeAuditorAnalyser.Enumerator
 
         objEnumerator.GObj_DataHandler = GObj_DataHandler
         If Not lstComputerNames Is Nothing Then
@@ -425,9 +425,9 @@ ErrImport:
 
             ' The Enumerator store is checked for the active backend before enumeration writes to
             ' it.
-            If ADConnectionManager.BackEndDatabase = ConnectionType.REGISTRY Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = ConnectionType.SQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
             objEnumerator.CollectFolderWithDictionary(lstDomainNames, False)
@@ -446,11 +446,11 @@ ErrImport:
         Dim strTableName As String = String.Empty
 
 
-        If ADConnectionManager.BackEndDatabase = ConnectionType.REGISTRY Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConnection = CreateObject("ADODB.Connection")
-            pblnIsConnectionopen = OpenConnection(objConnection, GObj_DataHandler.DbName("Power Search"))
-        ElseIf ADConnectionManager.BackEndDatabase = ConnectionType.SQL Then
-            pblnIsConnectionopen = OpenDBConnectionEx(objConnection, GObj_DataHandler.SingleSQLDbName("Power Search"))
+            pblnIsConnectionopen = ReportHelpers.OpenConnection(objConnection, GObj_DataHandler.DbName("Power Search"))
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+            pblnIsConnectionopen = ReportHelpers.OpenDBConnectionEx(objConnection, GObj_DataHandler.SingleSQLDbName("Power Search"))
             strTableName = GObj_DataHandler.GetTableResName("Power Search")
         End If
 
@@ -460,10 +460,10 @@ ErrImport:
             Exit Sub
         End If
 
-        If ADConnectionManager.BackEndDatabase = ConnectionType.REGISTRY Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objRecordset = CreateObject("ADODB.Recordset")
-            pblnIsRecordsetOpen = OpenRecordSet(objRecordset, "Select * from tblHostsListForObjectEnum where [TaskName] = " & Quotes(strReportID), objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-        ElseIf ADConnectionManager.BackEndDatabase = ConnectionType.SQL Then
+            pblnIsRecordsetOpen = ReportHelpers.OpenRecordSet(objRecordset, "Select * from tblHostsListForObjectEnum where [TaskName] = " & Quotes(strReportID), objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             pblnIsRecordsetOpen = mGlob.OpenRecordsetEx(objConnection, objRecordset, "Select * from [" & strTableName & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(strReportID))
         End If
 
@@ -482,19 +482,19 @@ ErrImport:
                 objRecordset.MoveNext()
             End While
 
-            If ADConnectionManager.BackEndDatabase = ConnectionType.REGISTRY Then
-                CloseRecordset(objRecordset, True)
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                ReportHelpers.CloseRecordset(objRecordset, True)
             Else
-                CloseRecordsetEx(objRecordset)
+                ReportHelpers.CloseRecordsetEx(objRecordset)
             End If
 
         End If
 
         ' The connection is closed whether or not the recordset opened.
-        If ADConnectionManager.BackEndDatabase = ConnectionType.REGISTRY Then
-            CloseConnection(objConnection)
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+            ReportHelpers.CloseConnection(objConnection)
         Else
-            CloseDBConnectionEx(objConnection)
+            ReportHelpers.CloseDBConnectionEx(objConnection)
         End If
 
     End Sub
@@ -512,7 +512,7 @@ ErrImport:
         ' "Enumeration-Shares", the ReportName matched in tblStatus.
         Dim strTblStatus As String = Mid(strRecordSetName, InStr(strRecordSetName, "-") + 1)
         If lstcomputer.Count > 0 Then
-            If ADConnectionManager.BackEndDatabase = ConnectionType.REGISTRY Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' Registry-backend tables have no prefix. TableprefixName is ByVal, so the
                 ' caller's value is unchanged.
                 TableprefixName = String.Empty
@@ -532,7 +532,7 @@ ErrImport:
 
                 ' The loop stops at the first host with no matching row. True means at least one
                 ' report is missing. An empty list returns False.
-                If Not HasData(strSQL, SDB) Then
+                If Not ReportHelpers.HasData(strSQL, SDB) Then
                     blnHasData = True
                     Exit For
                 End If

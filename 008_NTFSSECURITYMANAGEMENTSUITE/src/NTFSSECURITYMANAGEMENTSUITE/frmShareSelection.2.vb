@@ -88,7 +88,7 @@ Partial Public Class frmShareSelection
     ''' Because this is WithEvents, any handler with a Handles clause for it is hooked to whichever
     ''' dialog is assigned, and is unhooked when the field is set to Nothing or replaced.
     ''' </summary>
-    Private WithEvents mobjProcessingDialog As NtfsSecurityReports.ProcessingDialog
+    Private WithEvents mobjProcessingDialog As NtfsSecurityReports.ProgressDialogController
 
     ''' <summary>
     ''' Defaults to False until it is set.

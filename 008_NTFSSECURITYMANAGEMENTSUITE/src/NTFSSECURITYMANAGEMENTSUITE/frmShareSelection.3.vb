@@ -65,9 +65,9 @@ Partial Public Class frmShareSelection
                     ' If neither radio button is checked, EnumerationMode keeps its previous
                     ' value, and that value is saved into the settings file.
                     If RemoteOnlyRadio.Checked Then
-                        NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = DomainType.ActiveDirectory
+                        NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration
                     ElseIf LocalOnlyRadio.Checked Then
-                        NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = DomainType.Workgroup
+                        NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
                     End If
                     Dim DirectoryPath As String = "Settings"
                     NTFSSecurityManagementSuiteCommon.mGlob.CheckandCreateDatabaseSettings(IO.Path.Combine(NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(DirectoryPath, True), "SQLServerDetails.xml"), IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, "MDB", "SQL"), False, "", "", NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode, True, 30, True, "ShowAll", NTFSSecurityManagementSuiteCommon.ADConnectionManager.IsADDomainControllers, NTFSSecurityManagementSuiteCommon.ADConnectionManager.IsADServers, NTFSSecurityManagementSuiteCommon.ADConnectionManager.IsADWorkstations, True)
@@ -123,7 +123,7 @@ Partial Public Class frmShareSelection
         Next
     End Sub
 
-    Private Sub OnCancelClicked(ByVal sender As Object, ByVal e As EventArgs) Handles btnCancel.Click
+    Private Sub OnCancelClicked(ByVal sender As Object, ByVal e As EventArgs) Handles CancelButton.Click
         Me.Close()
     End Sub
 
@@ -142,12 +142,12 @@ Partial Public Class frmShareSelection
                     StopButton.Text = "&Manually enter Share path"
 
                 End If
-                LoadManualPaths(sender, e)
+                OnSharesGridLoad(sender, e)
             Else
                 pnlCredentials.Visible = False
                 ActionPanel.Visible = True
                 ProgressPanel.Visible = False
-                LoadDomain(sender, e)
+                OnSharesLoaded(sender, e)
             End If
 
             ' Confirm stays disabled until a server's shares are loaded and a shared folder is

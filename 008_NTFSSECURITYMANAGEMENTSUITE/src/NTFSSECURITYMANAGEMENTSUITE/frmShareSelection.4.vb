@@ -167,13 +167,13 @@ Partial Public Class frmShareSelection
                         If eachSubNode.Nodes.ContainsKey("#USER_NAME#") Then
                             eachSubNode.Nodes.Item("#USER_NAME#").Remove()
                         End If
-                        MainForm.msg.Text = "Searching shares in" & "Workstations " & "'" & eachSubNode.Text & "' ..."
+                        My.Forms.MainForm.msg.Text = "Searching shares in" & "Workstations " & "'" & eachSubNode.Text & "' ..."
                         ' The path is built as "parent\server", so a scan-server node must have a
                         ' parent node.
                         ProcessManualUserServerInput(eachSubNode.Parent.Text & "\" & eachSubNode.Text, True, eachSubNode, True)
                         ' Lets the status text paint before it is cleared.
                         Application.DoEvents()
-                        MainForm.msg.Text = ""
+                        My.Forms.MainForm.msg.Text = ""
                     End If
                     TraverseSubNodeAndEnumerateShares(eachSubNode)
                 Next
@@ -192,10 +192,10 @@ Partial Public Class frmShareSelection
             If SubNode.Nodes.ContainsKey("#USER_NAME#") Then
                 SubNode.Nodes.Item("#USER_NAME#").Remove()
             End If
-            MainForm.msg.Text = "Searching shares in" & "Workstations " & "'" & SubNode.Text & "' ..."
+            My.Forms.MainForm.msg.Text = "Searching shares in" & "Workstations " & "'" & SubNode.Text & "' ..."
             ProcessManualUserServerInput(SubNode.Parent.Text & "\" & SubNode.Text, True, SubNode, True)
             Application.DoEvents()
-            MainForm.msg.Text = ""
+            My.Forms.MainForm.msg.Text = ""
         End If
         If SubNode.Nodes.Count > 0 Then
             For Each eachSubNode In SubNode.Nodes
@@ -324,10 +324,10 @@ Partial Public Class frmShareSelection
                 ' This is shared by all instances of the form. When it is set, expanding a server
                 ' node does not search for shares.
                 If blnNotEnumerateShare = False Then
-                    MainForm.msg.Text = "Searching shares in" & "Workstations " & "'" & myNode.Text & "' ..."
+                    My.Forms.MainForm.msg.Text = "Searching shares in" & "Workstations " & "'" & myNode.Text & "' ..."
                     ProcessManualUserServerInput(myNode.Parent.Text & "\" & myNode.Text, True, myNode, True)
                     Application.DoEvents()
-                    MainForm.msg.Text = ""
+                    My.Forms.MainForm.msg.Text = ""
                 End If
             End If
 
@@ -454,12 +454,12 @@ Partial Public Class frmShareSelection
                     TVClickedNode.Nodes.Item("#USER_NAME#").Remove()
                 End If
                 If blnNotEnumerateShare = False Then
-                    MainForm.msg.Text = "Searching shares in" & "Workstations " & "'" & TVClickedNode.Text & "' ..."
+                    My.Forms.MainForm.msg.Text = "Searching shares in" & "Workstations " & "'" & TVClickedNode.Text & "' ..."
                     Cursor = Cursors.WaitCursor
                     ProcessManualUserServerInput(TVClickedNode.Parent.Text & "\" & TVClickedNode.Text, True, TVClickedNode, True)
                     Cursor = Cursors.Default
                     Application.DoEvents()
-                    MainForm.msg.Text = ""
+                    My.Forms.MainForm.msg.Text = ""
                 Else
                     Dim RetStruct As New DomainUserNameandPasswordInfo
                     RetStruct = NtfsSecurityReports.ReportHelpers.GetComputerDomainNameUserNamePasswordList(TVClickedNode.Text, Me.Handle.ToInt32, TVClickedNode.Parent.Text)

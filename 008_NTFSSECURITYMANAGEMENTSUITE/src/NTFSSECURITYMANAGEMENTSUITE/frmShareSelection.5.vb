@@ -164,7 +164,7 @@ Partial Public Class frmShareSelection
         Try
             ' A SQL Server back end is noted here and set again in Finally, so the setting is
             ' restored after the calls below, even when one of them throws.
-            If ADConnectionManager.BackEndDatabase = DATABASE_TYPE.SQLServer Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 DatabaseServerWas = True
             End If
 
@@ -223,7 +223,7 @@ Partial Public Class frmShareSelection
                             ShowProcessingDialog()
                             ' Lets the tree repaint before the status text is cleared.
                             Application.DoEvents()
-                            MainForm.msg.Text = ""
+                            My.Forms.MainForm.msg.Text = ""
                         End If
                     End If
                 End If
@@ -231,11 +231,11 @@ Partial Public Class frmShareSelection
 
             _afterExpandFlag = True
             _beforeCheckFlag = False
-            If DatabaseServerWas Then ADConnectionManager.BackEndDatabase = DATABASE_TYPE.SQLServer
+            If DatabaseServerWas Then ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "tvwEnterprise_AfterExpand")
         Finally
-            If DatabaseServerWas Then ADConnectionManager.BackEndDatabase = DATABASE_TYPE.SQLServer
+            If DatabaseServerWas Then ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
         End Try
     End Sub
 
@@ -288,10 +288,10 @@ Partial Public Class frmShareSelection
     Private Sub ShowProcessingDialog()
         ' A new dialog is made for each enumeration, and ShowDialog blocks until it closes.
         ' GetFolders and AddFileNodes read this field to notice Cancel.
-        mobjProcessingDialog = New ProcessingDialog
+        mobjProcessingDialog = New ProgressDialogController
         mobjProcessingDialog.DialogCaption = "Enumerating..."
         mobjProcessingDialog.DataCollectorObject = Me
-        mobjProcessingDialog.ProgressDialog = frmStatusDialog
+        mobjProcessingDialog.ProgressDialog = My.Forms.ProgressDialog
         mobjProcessingDialog.ShowDialog()
     End Sub
 
@@ -322,7 +322,7 @@ Partial Public Class frmShareSelection
                     ' The enumerator database name depends on the back end: DbName for SQLlight,
                     ' SingleSQLDbName otherwise.
                     If AnyShareWithoutStatus(colListOfServerNames, "Reports-Enumeration-Shares",
-                                            IIf(ADConnectionManager.BackEndDatabase = DATABASE_TYPE.SQLlight,
+                                            IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess,
                                                 StartupModule.GObj_DataHandler.DbName("Enumerator"),
                                                 StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) Then
                         EnumerateSharesForReport(colListOfServerNames, False)
@@ -441,7 +441,7 @@ Partial Public Class frmShareSelection
                         Continue For
                     Else
                         If mobjProcessingDialog IsNot Nothing Then
-                            If Not mobjProcessingDialog.CancelButtonclicked Then
+                            If Not NtfsSecurityReports.ReportHelpers.isReportCancelled Then
                                 ' The full path is the node key, so the node's Name carries the
                                 ' path later used for expanding and for the selection list.
                                 childNode = _currentNode.Nodes.Add(folderPath, dirInfo.Name, 2, 2)
@@ -492,7 +492,7 @@ Partial Public Class frmShareSelection
                     fileNode = New TreeNode()
                     fileNode.Text = Path.GetFileName(strFile)
                     If mobjProcessingDialog IsNot Nothing Then
-                        If Not mobjProcessingDialog.CancelButtonclicked Then
+                        If Not NtfsSecurityReports.ReportHelpers.isReportCancelled Then
                             ' Files use the full path as key and image 4, which marks them as file
                             ' nodes in the expand and check handlers.
                             selectedTreeNode.Nodes.Add(strFile, fileNode.Text, 4, 4)
@@ -532,7 +532,7 @@ Partial Public Class frmShareSelection
                 Cursor.Current = Cursors.WaitCursor
                 If Not blnIsRefresh Then
                     If AnyShareWithoutStatus(colListOfServerNames, "Reports-Enumeration-Shares",
-                                            IIf(ADConnectionManager.BackEndDatabase = DATABASE_TYPE.SQLlight,
+                                            IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess,
                                                 StartupModule.GObj_DataHandler.DbName("Enumerator"),
                                                 StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) Then
                         EnumerateSharesForReport(colListOfServerNames, False)
@@ -543,7 +543,7 @@ Partial Public Class frmShareSelection
 
                 ' Shares are loaded under ReferenceNode only after enumeration has finished, so
                 ' the tree reflects the enumerated data.
-                LoadSharesToTreeView2(colListOfServerNames, ReferenceNode, IIf(ADConnectionManager.BackEndDatabase = DATABASE_TYPE.SQLlight,
+                LoadSharesToTreeView2(colListOfServerNames, ReferenceNode, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess,
                                                 StartupModule.GObj_DataHandler.DbName("Enumerator"),
                                                 StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.GObj_DataHandler.GetTableResName("Enumerator"), True, ISProfile)
 

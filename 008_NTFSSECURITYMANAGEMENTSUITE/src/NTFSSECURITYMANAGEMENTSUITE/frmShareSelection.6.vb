@@ -42,7 +42,7 @@ Partial Public Class frmShareSelection
                 ' Reset on every call that has at least one server, even if the query later fails.
                 colSharedFoldersInfo = New Collection
 
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.Options.XML Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     cn = CreateObject("ADODB.Connection")
                     If OpenConnection(cn, strDomainName) Then
 
@@ -60,7 +60,7 @@ Partial Public Class frmShareSelection
                         Call CloseConnection(cn)
                     End If
 
-                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.Options.SQL Then
+                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                     If (OpenDBConnectionEx(cn, strDomainName)) Then
 
@@ -476,7 +476,7 @@ LErrorHandler:
                 strErrorMessage = ""
 
                 Try
-                    tvwDomains.Nodes.Clear()
+                    ResultTree.Nodes.Clear()
 
                     ' blnLocal mirrors the checkbox and is passed into the saved connection
                     ' settings.
@@ -487,7 +487,7 @@ LErrorHandler:
                     End If
 
                     If ValidateServerName() = True Then
-                        tvwDomains.Nodes.Clear()
+                        ResultTree.Nodes.Clear()
                         ' The computer name comes from DomainComboBox, the domain from
                         ' ServerComboBox and the user from PathTextBox.
                         l_computer_name = DomainComboBox.Text
@@ -504,7 +504,7 @@ LErrorHandler:
                             ' treated as a failure to find the domain.
                             If (NTFSSecurityManagementSuiteCommon.Utilities.GetNetBiosDomainName(l_computer_name, l_domain_name, l_user_name, strError, True, ErrNo, ColumnList)) Then
 
-                                tvwDomains.Visible = True
+                                ResultTree.Visible = True
 
                                 If ISEmpty(strError) = False Then
 
@@ -528,13 +528,13 @@ LErrorHandler:
                                         End If
                                     End If
                                 Else
-                                    tvwDomains.Visible = False
+                                    ResultTree.Visible = False
                                     MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap)
                                     SpecificSharesRadio.Checked = True
                                     Exit Sub
                                 End If
                             Else
-                                tvwDomains.Visible = False
+                                ResultTree.Visible = False
                                 strErrorMessage = "An unknown error occurred."
 
                                 If Not IsNothing(ErrNo) Then
@@ -550,7 +550,7 @@ LErrorHandler:
                                 Exit Sub
                             End If
                         Else
-                            tvwDomains.Visible = False
+                            ResultTree.Visible = False
                             MessageBox.Show("""" & DomainComboBox.Text & """ is skipped because it is no longer available in network.", "Pelvera NTFS Security Management Suite", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                             Exit Sub
                         End If
@@ -558,7 +558,7 @@ LErrorHandler:
                         DomainPassword = ""
                         DomainUserName = ""
 
-                        objChild = tvwDomains.Nodes.Add(l_computer_name, l_computer_name, 0, 0)
+                        objChild = ResultTree.Nodes.Add(l_computer_name, l_computer_name, 0, 0)
 
                         DomainPassword = l_computer_name
 
@@ -609,7 +609,7 @@ LErrorHandler:
 
             ' Leaving all-shares mode enables Confirm whether or not the grid has rows.
             ConfirmButton.Enabled = True
-            tvwDomains.Visible = False
+            ResultTree.Visible = False
             FooterLabel.Visible = True
         End If
 

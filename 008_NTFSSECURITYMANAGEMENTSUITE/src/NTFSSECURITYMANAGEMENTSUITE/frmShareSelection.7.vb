@@ -172,7 +172,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
 #End Region
 
 #Region " enumerate AD event on button click"
-        Private Sub LoadDomainTree(sender As Object, e As EventArgs) Handles EnumerateButton.Click
+        Private Sub LoadDomainTree(sender As Object, e As EventArgs) Handles SaveButton.Click
             ' enumerates the selected domain
             PermissionTree.Nodes.Clear()
             Try
@@ -224,11 +224,11 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
 
 #Region " node mouse click event"
         ''' <summary>
-        ''' The button is enabled only while at least one node in SharesTree is checked.
+        ''' The button is enabled only while at least one node in ResultTree is checked.
         ''' </summary>
-        Private Sub OnTreeViewNodeMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles SharesTree.NodeMouseClick
+        Private Sub OnTreeViewNodeMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles ResultTree.NodeMouseClick
             ' enables the connect button when nodes are selected
-            ConfirmButton.Enabled = HasCheckedNodes(Me.SharesTree)
+            ConfirmButton.Enabled = HasCheckedNodes(Me.ResultTree)
         End Sub
 #End Region
 
@@ -264,11 +264,11 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                     ' A "torch" first child marks a domain whose computers have not been
                     ' enumerated yet.
                     If tn.FirstNode.ImageKey = "torch" Then
-                        MainForm.msg.Text = "Searching servers in '" & tn.Text & "' domain..."
+                        My.Forms.MainForm.msg.Text = "Searching servers in '" & tn.Text & "' domain..."
                         FillTreeWithComputersEXForShares(PermissionTree, tn, False, "greencomputer", "", True, False, False)
                         ' DoEvents lets the status text repaint before it is cleared.
                         Application.DoEvents()
-                        MainForm.msg.Text = ""
+                        My.Forms.MainForm.msg.Text = ""
                     End If
 
                     ' A first child tagged "#SHARE#" marks a server whose shares are not loaded
@@ -283,13 +283,13 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                             tn.Nodes.Item("#USER_NAME#").Remove()
                         End If
 
-                        MainForm.msg.Text = "Searching shares inWorkstations '" & tn.Text & "' ..."
+                        My.Forms.MainForm.msg.Text = "Searching shares inWorkstations '" & tn.Text & "' ..."
                         ' The name passed is the grandparent text, a backslash and the server
                         ' text, e.g. DOMAIN1\SERVER1, so server nodes must sit two levels under
                         ' their domain node.
                         ProcessManualUserServerInput(tn.Parent.Parent.Text & "\" & tn.Text, True, tn, False)
                         Application.DoEvents()
-                        MainForm.msg.Text = ""
+                        My.Forms.MainForm.msg.Text = ""
 
                     End If
                 End If
@@ -305,7 +305,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
             ' Modifier bits are shifted down: Shift (&H10000) gives 1, Control (&H20000) gives 2
             ' and Alt (&H40000) gives 4.
             Dim shift As Short = e.KeyData \ &H10000
-            _ignoreKeyboardSelection = IgnoreKeyboardInputForNodeSelection(vbKey)
+            _ignoreKeyboardSelection = ReportHelpers.IgnoreKeyboardInputForNodeSelection(vbKey)
             If _ignoreKeyboardSelection = False Then
                 vbKey = 0
                 ' Checked is inverted before the synthetic click and inverted back after it, so
@@ -388,12 +388,12 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                     ' "Domains" root. The placeholder children are removed first.
                     If tn.Parent.Parent.Parent.Text = "Domains" Then
 
-                        MainForm.msg.Text = "Searching shares inWorkstations '" & tn.Text & "' ..."
+                        My.Forms.MainForm.msg.Text = "Searching shares inWorkstations '" & tn.Text & "' ..."
                         Me.Cursor = Cursors.WaitCursor
                         ProcessManualUserServerInput(tn.Parent.Parent.Text & "\" & tn.Text, True, tn, False)
                         Me.Cursor = Cursors.Default
                         Application.DoEvents()
-                        MainForm.msg.Text = ""
+                        My.Forms.MainForm.msg.Text = ""
 
                     End If
                 End If
@@ -486,7 +486,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
             Dim blnFolderExists As Boolean
             Dim enmDialogResult As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogResultEnum
             Try
-                blnFolderExists = InvokeScanProfileMgr(NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogStyleEnum.CountUserScanProfiles, enmDialogResult, Nothing, "IsMissing", "IsMissing")
+                blnFolderExists = InvokeScanProfileMgr(NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogStyleEnum.spDialogStyleClose, enmDialogResult, Nothing, "IsMissing", "IsMissing")
 
                 'rescanning the computers for Scan Profile
                 FavoritesTree.Nodes.Item("SCANROOTSlash").Nodes.Clear()
@@ -500,7 +500,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
 #End Region
 
 #Region " other UI events"
-        Private Sub OnNoOperation(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ReportButton.Click
+        Private Sub OnNoOperation(ByVal sender As System.Object, ByVal e As System.EventArgs)
         End Sub
 
         ''' <summary>
