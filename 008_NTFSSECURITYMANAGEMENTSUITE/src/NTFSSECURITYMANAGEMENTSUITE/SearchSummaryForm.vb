@@ -89,5 +89,59 @@ Public Class SearchSummaryForm
         AddLine("Folders", objReportInfo.SharedFolderList) : AddLine("Accounts", objReportInfo.SelectedAccounts)
     End Sub
 
+    ''' <summary>The saved templates' summaries (the template screen's Details): what each wizard stored under the template name.</summary>
+    Public Sub LoadSearchSummaryforGrant(ByVal strSearchName As String)
+        LoadSavedTask(strSearchName, "tblGrantSharedFoldersList", "tblGrantAccountsList", "tblGrantSelectedPermissions", "tblGrantSelectedAceTypes", "tblGrantSelectedApplyontoOption", "tblGrantSelectedApplyRules")
+    End Sub
+
+    Public Sub LoadSearchSummaryforCopy(ByVal strSearchName As String)
+        LoadSavedTask(strSearchName, "tblCopySourceFoldersList", "tblCopyTargetFoldersList", "tblCopyAccountsList")
+    End Sub
+
+    Public Sub LoadSearchSummaryforReplace(ByVal strSearchName As String)
+        LoadSavedTask(strSearchName, "tblReplaceSharedFoldersList", "tblReplaceAccountsList", "tblReplaceUserAccountsList", "tblReplaceSelectedPermissions", "tblReplaceSelectedAceTypes", "tblReplaceoptions")
+    End Sub
+
+    Public Sub LoadSearchSummaryforApplyCAP(ByVal strSearchName As String)
+        LoadSavedTask(strSearchName, "tblApplyCAPSharedFoldersList", "tblApplyCAPSearchReports")
+    End Sub
+
+    Public Sub LoadSearchSummaryforRevokeCAP(ByVal strSearchName As String)
+        LoadSavedTask(strSearchName, "tblRevokeCAPSharedFoldersList", "tblRevokeCAPOptions", "tblRevokeCAPSearchReports")
+    End Sub
+
+    Public Sub LoadSearchSummaryforRevoke(ByVal strSearchName As String)
+        LoadSavedTask(strSearchName, "tblRevokeSharedFoldersList", "tblRevokeAccountsList", "tblRevokeSelectedOrphanedSIDs", "tblRevokeSelectedPermissions", "tblRevokeSelectedAceTypes", "tblRevokeoptions")
+    End Sub
+
+    ''' <summary>One line per table: the values of the rows saved under the task name (TaskName itself left out).</summary>
+    Private Sub LoadSavedTask(ByVal strSearchName As String, ByVal ParamArray arrTables() As String)
+        Dim cn As Object = CreateObject("ADODB.Connection")
+        AddLine("Task", strSearchName)
+        Try
+            If NtfsSecurityReports.ReportHelpers.OpenConnection(cn, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Permission Manager")) Then
+                For Each strTable As String In arrTables
+                    Dim lstValues As New List(Of String)
+                    Dim cmd As Object = CreateObject("ADODB.Command")
+                    cmd.ActiveConnection = cn
+                    cmd.CommandText = "Select * from [" & strTable & "] where [TaskName]=?"
+                    cmd.Parameters.Append(cmd.CreateParameter("TaskName", 202, 1, Math.Max(1, Len(strSearchName)), strSearchName))
+                    Dim rs As Object = cmd.Execute()
+                    Do While Not rs.EOF
+                        For Each fld As Object In rs.Fields
+                            If Not String.Equals(fld.Name, "TaskName", StringComparison.OrdinalIgnoreCase) AndAlso Not IsDBNull(fld.Value) Then lstValues.Add(CStr(fld.Value))
+                        Next
+                        rs.MoveNext()
+                    Loop
+                    rs.Close()
+                    AddLine(strTable.Substring(3), lstValues)
+                Next
+                cn.Close()
+            End If
+        Catch ex As Exception
+            NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-SearchSummaryForm", "LoadSavedTask")
+        End Try
+    End Sub
+
 End Class
 End Namespace
