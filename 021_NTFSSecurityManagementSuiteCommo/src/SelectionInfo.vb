@@ -106,6 +106,7 @@ Public Class PermissionManagerinfo
     Public Property SpecialDenyper As Boolean
     Public Property IslocalDrive As Boolean
     Public Property Count As List(Of String) = New List(Of String)
+    Public Property SourceIndex As List(Of String) = New List(Of String)
     Public Property CopyPermission As System.Windows.Forms.ListView
     Public Property Flaglist As System.Windows.Forms.ListView
     Public Property SID As System.Windows.Forms.ListView
