@@ -25,7 +25,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
         Cursor.Current = Cursors.WaitCursor ' cursor changed
         ' Redrawing of the list is held off until LockWindowUpdate(0) below.
-        LockWindowUpdate(GRdLVw.Handle.ToInt32)
+        NtfsSecurityReports.ReportHelpers.LockWindowUpdate(GRdLVw.Handle.ToInt32)
 
         EvaluationLimitWarned = False
 
@@ -36,10 +36,10 @@ Partial Public Class FrmCopyPermissionsWizard
         If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             'make connections to DB connection
             con = CreateObject("ADODB.Connection")
-            Ret = OpenConnection(con, GObj_DataHandler.DbName("Permission Manager"))
+            Ret = NtfsSecurityReports.ReportHelpers.OpenConnection(con, GObj_DataHandler.DbName("Permission Manager"))
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             'make connections to DB connection
-            Ret = OpenDBConnectionEx(con, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+            Ret = NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(con, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             DomainSIDXRef = GObj_DataHandler.GetTableResName("Permission Manager")
         End If
 
@@ -51,7 +51,7 @@ Partial Public Class FrmCopyPermissionsWizard
                 ' The Access table has no prefix; on SQL Server the table name is prefixed with
                 ' the value from GetTableResName.
                 Query = "Select * from [tblCopyAccountIndex] where [TaskName] = " & Quotes(TaskName)
-                RecordSetOpened = OpenRecordSet(rs, Query, con, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
+                RecordSetOpened = NtfsSecurityReports.ReportHelpers.OpenRecordSet(rs, Query, con, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
 
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 Query = "Select * from [" & DomainSIDXRef & "tblCopyAccountIndex] where [TaskName] = " & Quotes(TaskName)
@@ -79,21 +79,21 @@ Partial Public Class FrmCopyPermissionsWizard
                 Loop
 
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-                    CloseRecordset(rs)
+                    NtfsSecurityReports.ReportHelpers.CloseRecordset(rs)
                 Else
-                    CloseRecordsetEx(rs)
+                    NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(rs)
                 End If
 
             End If
 
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-                CloseConnection(con)
+                NtfsSecurityReports.ReportHelpers.CloseConnection(con)
             Else
-                CloseDBConnectionEx(con)
+                NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(con)
             End If
         End If
 
-        LockWindowUpdate(0)
+        NtfsSecurityReports.ReportHelpers.LockWindowUpdate(0)
         Cursor.Current = Cursors.Default ' cursor changed
 
     End Sub
@@ -112,7 +112,7 @@ Partial Public Class FrmCopyPermissionsWizard
         Dim DomainSIDXRef As String = String.Empty
 
         Cursor.Current = Cursors.WaitCursor ' cursor changed
-        LockWindowUpdate(GRdLVw.Handle.ToInt32)
+        NtfsSecurityReports.ReportHelpers.LockWindowUpdate(GRdLVw.Handle.ToInt32)
 
         EvaluationLimitWarned = False
 
@@ -123,10 +123,10 @@ Partial Public Class FrmCopyPermissionsWizard
         If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             'make connections to DB connection
             con = CreateObject("ADODB.Connection")
-            Ret = OpenConnection(con, GObj_DataHandler.DbName("Permission Manager"))
+            Ret = NtfsSecurityReports.ReportHelpers.OpenConnection(con, GObj_DataHandler.DbName("Permission Manager"))
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             'make connections to DB connection
-            Ret = OpenDBConnectionEx(con, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+            Ret = NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(con, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             DomainSIDXRef = GObj_DataHandler.GetTableResName("Permission Manager")
         End If
 
@@ -136,7 +136,7 @@ Partial Public Class FrmCopyPermissionsWizard
                 rs = CreateObject("ADODB.Recordset")
 
                 Query = "Select * from [tblCopyShareIndex] where [TaskName] = " & Quotes(TaskName)
-                RecordSetOpened = OpenRecordSet(rs, Query, con, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
+                RecordSetOpened = NtfsSecurityReports.ReportHelpers.OpenRecordSet(rs, Query, con, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
 
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 Query = "Select * from [" & DomainSIDXRef & "tblCopyShareIndex] where [TaskName] = " & Quotes(TaskName)
@@ -164,21 +164,21 @@ Partial Public Class FrmCopyPermissionsWizard
                 Loop
 
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-                    CloseRecordset(rs)
+                    NtfsSecurityReports.ReportHelpers.CloseRecordset(rs)
                 Else
-                    CloseRecordsetEx(rs)
+                    NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(rs)
                 End If
 
             End If
 
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-                CloseConnection(con)
+                NtfsSecurityReports.ReportHelpers.CloseConnection(con)
             Else
-                CloseDBConnectionEx(con)
+                NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(con)
             End If
         End If
 
-        LockWindowUpdate(0)
+        NtfsSecurityReports.ReportHelpers.LockWindowUpdate(0)
         Cursor.Current = Cursors.Default ' cursor changed
 
     End Sub
@@ -200,14 +200,14 @@ Partial Public Class FrmCopyPermissionsWizard
 
             'make connections to DB connection
             cnt = CreateObject("ADODB.Connection")
-            HandleZero = OpenConnection(cnt, DB)
+            HandleZero = NtfsSecurityReports.ReportHelpers.OpenConnection(cnt, DB)
         Else
             ' Here the SQL Server table prefix is written out rather than taken from
             ' GetTableResName.
-            ZapSQLTable("[PermissionManagertblCopyCheckedAccounts]", DB, "[TaskName] = " & Quotes(TaskNm))
+            NtfsSecurityReports.ReportHelpers.ZapSQLTable("[PermissionManagertblCopyCheckedAccounts]", DB, "[TaskName] = " & Quotes(TaskNm))
 
             'make connections to DB connection
-            HandleZero = OpenDBConnectionEx(cnt, DB)
+            HandleZero = NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(cnt, DB)
         End If
 
         If HandleZero Then
@@ -216,7 +216,7 @@ Partial Public Class FrmCopyPermissionsWizard
                 rs = CreateObject("ADODB.Recordset")
                 ' The 1=2 filter returns no rows; the recordset only supplies the table's columns
                 ' for AddNew.
-                RecordSetOpened = OpenRecordSet(rs, "Select * from [tblCopyCheckedAccounts] where 1=2", cnt, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
+                RecordSetOpened = NtfsSecurityReports.ReportHelpers.OpenRecordSet(rs, "Select * from [tblCopyCheckedAccounts] where 1=2", cnt, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
             Else
                 RecordSetOpened = OpenRecordsetEx(cnt, rs, "Select * from [PermissionManagertblCopyCheckedAccounts] where 1=2")
             End If
@@ -255,16 +255,16 @@ Partial Public Class FrmCopyPermissionsWizard
                 Next
 
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-                    CloseRecordset(rs)
+                    NtfsSecurityReports.ReportHelpers.CloseRecordset(rs)
                 Else
-                    CloseRecordsetEx(rs)
+                    NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(rs)
                 End If
             End If
 
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-                CloseConnection(cnt)
+                NtfsSecurityReports.ReportHelpers.CloseConnection(cnt)
             Else
-                CloseDBConnectionEx(cnt)
+                NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(cnt)
             End If
 
         End If

@@ -388,14 +388,14 @@ Filterowners4:
 
 #Region "Events"
 #Region "OnExplicitOnlyToolTip (Event) - Shows the tool tip for the option - 'Select explicit permissions only' "
-    Private Sub OnExplicitOnlyToolTip(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles toolTipBoxAllowInheritPermissionsChk.Click
+    Private Sub OnExplicitOnlyToolTip(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddTargetButton.Click
         ShowToolTip("This option will select only explicit permissions. It will exclude inherited permissions" & vbNewLine & "from the permissions/access control list of source share/folder." & vbNewLine, Me.ReplaceCheckBox, "Select explicit permissions only", System.Windows.Forms.ToolTipIcon.Info)
     End Sub
 #End Region
 
 
 #Region "OnInheritedOnlyToolTip (Event) - Shows the tool tip for the option - 'Select inherited permissions only'"
-    Private Sub OnInheritedOnlyToolTip(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles toolTipBoxNotAllowInheritPermissionsChk.Click
+    Private Sub OnInheritedOnlyToolTip(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddButton2.Click
         Me.ShowToolTip("This option will select only inherited permissions. It will exclude explicit permissions" & vbNewLine & "from the permissions/access control list of source share/folder." & vbNewLine, Me.InheritCheckBox2, "Select inherited permissions only", System.Windows.Forms.ToolTipIcon.Info)
     End Sub
 #End Region
@@ -476,7 +476,7 @@ Filterowners4:
 #End Region
 
 #Region "OnAssignmentRuleToolTip (Event) - Shows the tool tip for the option - 'Assignment Rule'"
-    Private Sub OnAssignmentRuleToolTip(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolTipBoxRule.Click
+    Private Sub OnAssignmentRuleToolTip(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RemoveTargetButton.Click
         Me.ShowRuleToolTip("This option will copy permissions on subfolders and files that do not have inheritance set (non-inherited folders and files) with respect to the above options." + Chr(013) + Chr(010) + "Note: If this option is checked, the subfolders and files must have the applicable rights for the owner or the currently logged on user to perform this operation.", Me.TargetRadioButton, "Assignment Rule", System.Windows.Forms.ToolTipIcon.Info)
     End Sub
 #End Region

@@ -181,7 +181,7 @@ Partial Public Class FrmCopyPermissionsWizard
         strEnumeratedFolders = Nothing
 
     End Sub
-    Private Sub ShowEnterpriseShareSelection(ByVal sender As Object, ByVal e As System.EventArgs) Handles EnumerateServerBTN.Click
+    Private Sub ShowEnterpriseShareSelection(ByVal sender As Object, ByVal e As System.EventArgs) Handles ClearButton.Click
         ' Errors in this handler are skipped and execution continues with the next statement.
         On Error Resume Next
         Dim vntObjectEnumerationOptionsDLG As DialogResult
@@ -194,12 +194,12 @@ Partial Public Class FrmCopyPermissionsWizard
         _searchInfo.EnableApplyToOption = False
         _searchInfo.OperationMode = True
         _searchInfo.ReportName = _permissionManagerInfo.ReportKey
-        _searchInfo.HostSelectionDescriptionType = NTFSSecurityManagementSuiteCommon.SearchInfo.PowerExportActionEnum.frmEnterpriseWithShares
+        _searchInfo.HostSelectionDescriptionType = NTFSSecurityManagementSuiteCommon.SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
         ' These report keys enumerate folders; every other report key enumerates shares.
         If (_permissionManagerInfo.ReportKey = "Report213" Or _permissionManagerInfo.ReportKey = "Report222") Or (_permissionManagerInfo.ReportKey = "Report211") Or (_permissionManagerInfo.ReportKey = "Report213") Or _permissionManagerInfo.ReportKey = "Report214" Then
-            _searchInfo.EnumObjectType = NTFSSecurityManagementSuiteCommon.SearchInfo.enEnumObjectType.FolderEnum
+            _searchInfo.EnumObjectType = 1
         Else
-            _searchInfo.EnumObjectType = NTFSSecurityManagementSuiteCommon.SearchInfo.enEnumObjectType.ShareEnum
+            _searchInfo.EnumObjectType = 2
         End If
         My.Forms.frmEnterpriseWithShares.gobjReportInfo = _searchInfo
         ' The form's tree is read before the default instance is set to Nothing, so the next
@@ -261,7 +261,7 @@ Partial Public Class FrmCopyPermissionsWizard
             cmbDomain = TargetDriveComboBox
         End If
     End Sub
-    Private Sub OnImportUncPathsClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSourceImport.Click
+    Private Sub OnImportUncPathsClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles NextButton.Click
         ' to select the file has to be imported
 
         On Error GoTo Errorhandler
@@ -507,7 +507,7 @@ Errorhandler:
         End If
 
     End Sub
-    Private Sub OnImportTargetClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnTargetImport.Click
+    Private Sub OnImportTargetClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BrowseTargetButton.Click
 
         On Error GoTo Errorhandler
 

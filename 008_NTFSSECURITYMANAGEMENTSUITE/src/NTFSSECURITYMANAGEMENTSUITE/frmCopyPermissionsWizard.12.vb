@@ -8,8 +8,6 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
 Partial Public Class FrmCopyPermissionsWizard
     Inherits System.Windows.Forms.Form
 
-    Public Property Rights As System.Windows.Forms.ListView
-
     ''' <summary>
     ''' Appends one checked row per folder saved under the task ReportName. The grid is not cleared
     ''' first.

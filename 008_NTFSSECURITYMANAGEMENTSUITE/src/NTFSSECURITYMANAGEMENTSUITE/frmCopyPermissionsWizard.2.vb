@@ -241,7 +241,7 @@ Partial Public Class FrmCopyPermissionsWizard
             Me.WizardTabs.SelectTab(vctlvpage - 1 - 1)
         End If
     End Function
-    Private Sub ResetAndGoBack(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnPrevious.Click
+    Private Sub ResetAndGoBack(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles RemoveButton.Click
         ' Balloons shown on the current page are cleared so none linger over the page being
         ' returned to.
         Me.MainToolTip.RemoveAll()
@@ -295,7 +295,7 @@ Partial Public Class FrmCopyPermissionsWizard
             If DeselectAllButton.Text = "&Finish" And IsSearchLoaded Then
                 Cursor.Current = Cursors.WaitCursor
                 DeselectAllButton.Enabled = False
-                RefreshDetails()
+                Me.Refresh()
                 'Add to db with saved report name
                 SaveSearch(False, stringText)
                 _searchInfo.IsSearchReport = True
@@ -308,14 +308,14 @@ Partial Public Class FrmCopyPermissionsWizard
                     Cursor.Current = Cursors.WaitCursor
                     'provides general description when user choose not give a Description
                     stringText = "<New search(unsaved)>"
-                    RefreshDetails()
+                    Me.Refresh()
                     'Disable Save button
                     DeselectAllButton.Enabled = False
                     ' Add to db without saved report name
                     PrepareFolderPermissionsReport(REPORT_ID, Me.SourceGrid, Me.TargetGrid, Me.FoldersListView.CheckedItems, stringText)
                 Else
                     Cursor.Current = Cursors.WaitCursor
-                    RefreshDetails()
+                    Me.Refresh()
                     'Disable Save button
                     DeselectAllButton.Enabled = False
                     'Call the save search method to save the search report to db
@@ -342,7 +342,7 @@ Partial Public Class FrmCopyPermissionsWizard
     End Sub
 
 
-    Private Sub AddSourcePath(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnAdd.Click
+    Private Sub AddSourcePath(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles BrowseButton.Click
         On Error GoTo FuncError
         Dim ComputerName As String = String.Empty, Mydomain As String = String.Empty, myOU As String = String.Empty, strMyDC As String, strERRMsg As String, objAttributes As Object = Nothing
         strERRMsg = ""
@@ -448,7 +448,7 @@ Partial Public Class FrmCopyPermissionsWizard
 FuncError:
         WriteToLog(Err.Number, Err.Description(), "NTFSMANAGER-Main-frmCopyPermissionWizard", "btnAdd_Click")
     End Sub
-    Private Sub AddTargetPath(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnAddTarget.Click
+    Private Sub AddTargetPath(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles AddButton.Click
         'Button to add the object to Target list
         On Error GoTo FuncError
         Dim ComputerName As String = String.Empty, Mydomain As String = String.Empty, myOU As String = String.Empty, strMyDC As String, strERRMsg As String, objAttributes As Object = Nothing

@@ -12,7 +12,7 @@ Partial Public Class FrmCopyPermissionsWizard
     ''' Runs when the permissions page is entered, so it guards the move from step 2 to step 3. On
     ''' failure it returns to the targets tab (index 1) and leaves the step labels unchanged.
     ''' </summary>
-    Private Sub ValidateTargetShares(ByVal e As System.Object, ByVal m As System.EventArgs) Handles PermissionsTabPage.Enter
+    Private Sub ValidateTargetShares(ByVal e As System.Object, ByVal m As System.EventArgs) Handles PermissionsTab.Enter
         Try
 
             ' check for source share\folder duplicated with target share/folder
@@ -50,7 +50,7 @@ Partial Public Class FrmCopyPermissionsWizard
     ''' Guards step 3 to step 4 and returns to the permissions tab (index 2) when no entry is
     ''' checked.
     ''' </summary>
-    Private Sub ValidatePermissionSelection(ByVal e As System.Object, ByVal m As System.EventArgs) Handles RulesTabPage.Enter
+    Private Sub ValidatePermissionSelection(ByVal e As System.Object, ByVal m As System.EventArgs) Handles SummaryTab.Enter
         Try
 
             If FoldersListView.CheckedItems.Count = 0 Then
@@ -69,7 +69,7 @@ Partial Public Class FrmCopyPermissionsWizard
     ''' <summary>
     ''' Guards step 4 to step 5. Every failure returns to the rules tab (index 3).
     ''' </summary>
-    Private Sub ValidateAssignmentRules(ByVal e As System.Object, ByVal m As System.EventArgs) Handles TemplateTabPage.Enter
+    Private Sub ValidateAssignmentRules(ByVal e As System.Object, ByVal m As System.EventArgs) Handles OptionsTab.Enter
         Try
 
             If SkipExistingRadioButton.Checked = False And CopyAllRadioButton.Checked = False And AllowOverwriteRadioButton.Checked = False Then
@@ -265,7 +265,7 @@ Partial Public Class FrmCopyPermissionsWizard
     ''' Guards step 1 to step 2. Every failure returns to the source tab (index 0) and disables
     ''' RemoveButton.
     ''' </summary>
-    Private Sub ValidateSourceSelection(ByVal e As System.Object, ByVal m As System.EventArgs) Handles TargetTabPage.Enter
+    Private Sub ValidateSourceSelection(ByVal e As System.Object, ByVal m As System.EventArgs) Handles TargetSelectionTab.Enter
         Try
             Dim intIndex As Integer
 
@@ -303,7 +303,7 @@ Partial Public Class FrmCopyPermissionsWizard
         End Try
     End Sub
 
-    Private Sub ShowSourceStep(ByVal e As System.Object, ByVal m As System.EventArgs) Handles SourceTabPage.Enter
+    Private Sub ShowSourceStep(ByVal e As System.Object, ByVal m As System.EventArgs) Handles SourceSelectionTab.Enter
         Try
             DeselectAllButton.Text = "&Next"
             RemoveButton.Enabled = False
@@ -320,7 +320,7 @@ Partial Public Class FrmCopyPermissionsWizard
         ' only while input has not been given.
         If _permissionManagerInfo.ReportKey = REPORT_ID And IsSearchLoaded = False Then
 
-            If IsInputAlreadyGiven = False Then
+            If ReportHelpers.IsInputAlreadyGiven = False Then
 
                 If Me.Visible = True Then
                     ' From here to the end of the handler, errors are skipped and execution
@@ -331,7 +331,7 @@ Partial Public Class FrmCopyPermissionsWizard
                         Dim oError As New Object
                         ' The flag is set here only when the source grid has no rows at all.
                         If SourceGrid.Rows.Count = 0 Then
-                            IsInputAlreadyGiven = True
+                            ReportHelpers.IsInputAlreadyGiven = True
                         End If
                     End If
 
@@ -344,7 +344,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
     Private Sub OnWizardClosed(ByVal e As System.Object, ByVal m As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' Clears the flag so it does not carry over once the wizard is closed.
-        IsInputAlreadyGiven = False
+        ReportHelpers.IsInputAlreadyGiven = False
 
     End Sub
 
@@ -364,12 +364,12 @@ Partial Public Class FrmCopyPermissionsWizard
         End If
 
     End Sub
-    Private Sub OnCancelClicked(ByVal e As System.Object, ByVal m As System.EventArgs) Handles CloseWizardButton.Click
+    Private Sub OnCancelClicked(ByVal e As System.Object, ByVal m As System.EventArgs) Handles SelectAllButton.Click
         _permissionManagerInfo.IsDialogCancelled = True
         Me.Close()
     End Sub
 
-    Private Sub ShowSummaryStep(ByVal e As System.Object, ByVal m As System.EventArgs) Handles SummaryTabPage.Enter
+    Private Sub ShowSummaryStep(ByVal e As System.Object, ByVal m As System.EventArgs) Handles ConfirmationTab.Enter
         Try
 
 
@@ -388,7 +388,7 @@ Partial Public Class FrmCopyPermissionsWizard
                 End If
             End If
 
-            ShowSummaryReport()
+            LoadSelectionSummary()
             lblStep.Text = "Step 6 of 6: Summary Report"
             lblDescription.Text = "Shows the details of all inputs provided in the wizard"
             DeselectAllButton.Text = "&Finish"
@@ -743,7 +743,7 @@ Partial Public Class FrmCopyPermissionsWizard
         Dim blnIsFirstFolder As Boolean
         Dim dlgresult As DialogResult
 
-        IsInputAlreadyGiven = True
+        ReportHelpers.IsInputAlreadyGiven = True
 
         EvaluationLimitWarned = False
         _searchInfo.IsPermissionsReport = True
@@ -752,7 +752,7 @@ Partial Public Class FrmCopyPermissionsWizard
         _searchInfo.EnableApplyToOption = False
         _searchInfo.OperationMode = True
         _searchInfo.ReportName = _permissionManagerInfo.ReportKey
-        _searchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.CopyWizard
+        _searchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
 
         ' The listed keys map to EnumObjectType 1. Every other key, including REPORT_ID, maps to
         ' 2.
@@ -784,7 +784,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
         ' Uses the tree from whichever picker tab was open: index 0 gives the enterprise tree,
         ' otherwise the shares tree. IIf reads both trees.
-        Me.CollectSelectedShares(CType(IIf(frmEnterpriseWithShares.SelectionTabs.SelectedIndex = 0, frmEnterpriseWithShares.tvwEnterprise, frmEnterpriseWithShares.SharesTreeView), TreeView), False, blnIsFirstFolder, False)
+        Me.CollectSelectedShares(CType(IIf(frmEnterpriseWithShares.MainTabs.SelectedIndex = 0, frmEnterpriseWithShares.tvwEnterprise, frmEnterpriseWithShares.ReportTreeView), TreeView), False, blnIsFirstFolder, False)
         frmEnterpriseWithShares = Nothing
 
         If Not IsInputFromProgram Then

@@ -179,10 +179,10 @@ Partial Public Class FrmCopyPermissionsWizard
         Dim strEnumerationObject As String
         Dim strTaskName As String
 
-        If ADConnectionManager.BackEndDatabase = DataBase.SingleAccessDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ObjConnection = CreateObject("ADODB.Connection")
             GBooleanConnectiontoDb = ReportHelpers.OpenConnection(ObjConnection, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
-        ElseIf ADConnectionManager.BackEndDatabase = DataBase.SingleSQLDB Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             GBooleanConnectiontoDb = ReportHelpers.OpenDBConnectionEx(ObjConnection, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
         End If
         ' Rows are written only when the connection opened and the empty recordset could be opened
@@ -190,7 +190,7 @@ Partial Public Class FrmCopyPermissionsWizard
         If GBooleanConnectiontoDb = True Then
 
             strTaskName = strEnumObjects
-            If ADConnectionManager.BackEndDatabase = DataBase.SingleAccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' Deleting the rows for this task and object type before inserting makes a save
                 ' replace the stored host list rather than append to it. An empty colHostList
                 ' therefore clears the list. The option value 128 is ADO's adExecuteNoRecords,
@@ -200,7 +200,7 @@ Partial Public Class FrmCopyPermissionsWizard
                 ' The filter 1=2 matches no rows, so the recordset opens empty and only supplies
                 ' the column layout that AddNew needs.
                 GBooleanIsAdded = ReportHelpers.OpenRecordSet(ObjRecordset, "Select * from tblGrantHostsListForObjectEnum where 1=2", ObjConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-            ElseIf ADConnectionManager.BackEndDatabase = DataBase.SingleSQLDB Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ObjConnection.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strListItems), , CShort(128))
                 GBooleanIsAdded = mGlob.OpenRecordsetEx(ObjConnection, ObjRecordset, "Select * from [PermissionManagertblGrantHostsListForObjectEnum] where 1=2")
             End If
@@ -219,13 +219,13 @@ Partial Public Class FrmCopyPermissionsWizard
                     ObjRecordset.Update()
                 Next
                 ' The close call has to match the backend the recordset was opened on.
-                If ADConnectionManager.BackEndDatabase = DataBase.SingleAccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(ObjRecordset, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(ObjRecordset)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = DataBase.SingleAccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(ObjConnection)
             Else
                 ReportHelpers.CloseDBConnectionEx(ObjConnection)
@@ -242,7 +242,7 @@ Partial Public Class FrmCopyPermissionsWizard
         End If
     End Sub
 
-    Private Sub ShowSourcePathTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles SourcePathHelpButton.Click
+    Private Sub ShowSourcePathTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles RefreshButton.Click
         ShowToolTip("Add  source shared folder/file UNC path to the list" & vbCrLf & "The share UNC path " & vbCrLf & " should be in the format '\\ComputerName\SharedFolder'" & vbCrLf & vbCrLf & "Example. " & vbCrLf & "\\fs01.example\sample folder" & vbCrLf & "\\fs02.example\test folder" & vbCrLf, Me.SourcePathTextBox, "Add UNC share path", ToolTipIcon.Info)
     End Sub
 
@@ -261,30 +261,30 @@ Partial Public Class FrmCopyPermissionsWizard
         End With
     End Sub
 
-    Private Sub ShowProfileTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles ProfileHelpButton.Click
+    Private Sub ShowProfileTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles ImportButton.Click
         Call ReportHelpers.ShowTipForUserProfile(SecondaryToolTip, Me.SourceDriveComboBox, Me.SourceDriveComboBox)
     End Sub
 
-    Private Sub ShowImportSharesTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles ImportSharesHelpButton.Click
+    Private Sub ShowImportSharesTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles LoadButton.Click
 
         ShowToolTip("The file should contain the UNC sharepath" & vbCrLf & "in the format '\\ComputerName\SharedFolder' with each entry in a separate line." & vbCrLf & vbCrLf & "Example. " & vbCrLf & "\\fs02.example\sample folder" & vbCrLf & "\\fs01.example\test folder" & vbCrLf, Me.SourceGrid, "Import UNC sharepaths list", ToolTipIcon.Info)
 
     End Sub
-    Private Sub ShowImportListTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles ImportListHelpButton.Click
+    Private Sub ShowImportListTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles ResetButton.Click
 
         ShowToolTip("The file should contain the UNC sharepath" & vbCrLf & "in the format '\\ComputerName\SharedFolder' with each entry in a separate line." & vbCrLf & vbCrLf & "Example. " & vbCrLf & "\\fs02.example\sample folder" & vbCrLf & "\\fs01.example\test folder" & vbCrLf, Me.TargetGrid, "Import UNC sharepaths list", ToolTipIcon.Info)
 
     End Sub
 
-    Private Sub ShowTargetProfileTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles TargetProfileHelpButton.Click
+    Private Sub ShowTargetProfileTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles SaveButton.Click
         Call ReportHelpers.ShowTipForUserProfile(SecondaryToolTip, Me.TargetDriveComboBox, Me.TargetDriveComboBox)
     End Sub
 
-    Private Sub ShowTargetPathTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles TargetPathHelpButton.Click
+    Private Sub ShowTargetPathTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles ExportButton.Click
         ShowToolTip("Add target shared folder/file UNC path to the list" & vbCrLf & "The share UNC path " & vbCrLf & " should be in the format '\\ComputerName\SharedFolder'" & vbCrLf & vbCrLf & "Example. " & vbCrLf & "\\fs01.example\sample folder" & vbCrLf & "\\fs02.example\test folder" & vbCrLf, Me.TargetPathTextBox, "Add UNC share path", ToolTipIcon.Info)
     End Sub
 
-    Private Sub ShowAddRuleTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles AddRuleHelpButton.Click
+    Private Sub ShowAddRuleTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles ViewLogButton.Click
         Call ShowRuleToolTip("If a selected account already exists in the current list of explicitly assigned permissions, " & vbCrLf & " this option will add the selected permissions to the existing list." & vbCrLf & "Note:  This option will retain all existing account permissions.", Me.SkipExistingRadioButton, "Assignment Rule", ToolTipIcon.Info)
     End Sub
 
@@ -303,33 +303,33 @@ Partial Public Class FrmCopyPermissionsWizard
         End With
     End Sub
 
-    Private Sub ShowReplaceRuleTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles ReplaceRuleHelpButton.Click
+    Private Sub ShowReplaceRuleTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles SkipButton.Click
         Call ShowRuleToolTip("If a selected account already exists in the current list of permissions, this option will replace all" & vbCrLf & "explicitly assigned account permissions with the newly selected permissions for the account.", Me.AllowOverwriteRadioButton, "Assignment Rule", ToolTipIcon.Info)
 
     End Sub
 
-    Private Sub ShowClearRuleTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles ClearRuleHelpButton.Click
+    Private Sub ShowClearRuleTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles HelpRequestButton.Click
         Call ShowRuleToolTip("This option will remove all existing accounts that have explicitly assigned permissions for the selected target shared folder(s)/file(s)" & vbCrLf & "and replace them with the selected accounts and permissions. Note that this will not remove inherited permissions from parent folder." & vbCrLf & vbCrLf & "Caution: All existing account permissions will be cleaned up completely and the newly selected permissions will be applied.", Me.CopyAllRadioButton, "Assignment Rule", ToolTipIcon.Info)
     End Sub
 
-    Private Sub ShowInheritableRuleTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles InheritableRuleHelpButton.Click
+    Private Sub ShowInheritableRuleTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles ApplyButton.Click
         Call ShowRuleToolTip("This option will remove explicitly defined permissions on all descendants of the target object " & vbCrLf & "and replace them with inheritable permissions from this object.", Me.InheritCheckBox, "Assignment Rule", ToolTipIcon.Info)
     End Sub
 
-    Private Sub ShowAdvancedRuleTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles AdvancedRuleHelpButton.Click
+    Private Sub ShowAdvancedRuleTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles ClearButton2.Click
 
         ShowRuleToolTip("This option will allow the target shared folder(s)/file(s) to inherit permissions from its parent object.", Me.InheritRadioButton, "Advanced Rule", ToolTipIcon.Info)
     End Sub
 
-    Private Sub ShowCopyInheritanceTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles CopyInheritanceHelpButton.Click
+    Private Sub ShowCopyInheritanceTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles BrowseButton2.Click
         ShowRuleToolTip("This option will copy the permission entries that were" & vbCrLf & "previously inherited from the parent to this object.", Me.ModeRadioButton, "Inheritance Rule", ToolTipIcon.Info)
     End Sub
 
-    Private Sub ShowRemoveInheritanceTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles RemoveInheritanceHelpButton.Click
+    Private Sub ShowRemoveInheritanceTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles StartButton.Click
         ShowRuleToolTip("This option will remove the permission entries that were previously " & vbCrLf & "inherited from the parent and keep only those permissions explicitly selected here. " & vbCrLf & vbCrLf & "Caution: Removing permission inheritance from parent may break permissions/policies designed" & vbCrLf & "with the default inheritance option enabled. Use this option after a careful review.", Me.PreviewRadioButton, "Inheritance Rule", ToolTipIcon.Info)
     End Sub
 
-    Private Sub ShowExportTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles ExportHelpButton.Click
+    Private Sub ShowExportTip(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles OkButton.Click
         ShowRuleToolTip("This command will show and Export all explicitly defined permissions " & vbCrLf & "on all descendants of the target object.", Me.CloseButton, "Assignment Rule", ToolTipIcon.Info)
 
     End Sub

@@ -311,14 +311,14 @@ Partial Public Class FrmCopyPermissionsWizard
             For Each strKey In SelectedDC.Keys
                 Dim strValue As String = String.Empty
                 SelectedDC.TryGetValue(strKey, strValue)
-                ReportHelpers.SaveSelectedServerForAccountEnumerationforCopy(strTaskName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"), strKey, strValue, DCOption, "", "")
+                ReportHelpers.SaveSelectedServerForAccountEnumeration(strTaskName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"), strKey, strValue, DCOption, "", "")
             Next
 
             ' One row is written per workstation, with empty controller fields and an empty group
             ' list.
             For Each strKey In SelectedWk.Keys
                 Dim StrExtSearchGroups As String = String.Empty
-                ReportHelpers.SaveSelectedServerForAccountEnumerationforCopy(strTaskName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"), "", "", DCOption, strKey, StrExtSearchGroups)
+                ReportHelpers.SaveSelectedServerForAccountEnumeration(strTaskName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"), "", "", DCOption, strKey, StrExtSearchGroups)
             Next
 
 
