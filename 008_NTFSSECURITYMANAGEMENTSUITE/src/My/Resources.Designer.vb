@@ -33,5 +33,25 @@ Namespace My.Resources
                 Return CType(ResourceManager.GetObject("export_report"), System.Drawing.Bitmap)
             End Get
         End Property
+        Friend ReadOnly Property Replace_Add() As System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("Replace_Add"), System.Drawing.Bitmap)
+            End Get
+        End Property
+        Friend ReadOnly Property Replace_Delete() As System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("Replace_Delete"), System.Drawing.Bitmap)
+            End Get
+        End Property
+        Friend ReadOnly Property _027_folder_search() As System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("_027_folder_search"), System.Drawing.Bitmap)
+            End Get
+        End Property
+        Friend ReadOnly Property deleteicon() As System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("deleteicon"), System.Drawing.Bitmap)
+            End Get
+        End Property
     End Module
 End Namespace
