@@ -134,5 +134,61 @@ Public Class Enumerator
         End Get
     End Property
 
+    ''' <summary>
+    ''' Lists the users and groups of each named server (the account pickers' Collect): the three
+    ''' arrays run side by side, server, logon user and password; empty server entries are skipped.
+    ''' </summary>
+    Public Sub Collect(ByVal strServerNames() As String, ByVal strUserNames() As String, ByVal strPasswords() As String, ByVal blnAppend As Boolean)
+        For i As Integer = 0 To UBound(strServerNames)
+            If Not String.IsNullOrEmpty(strServerNames(i)) Then CollectUsersAndGroups(strServerNames(i), strServerNames(i), strUserNames(i), strPasswords(i), blnAppend)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Writes the users and groups of the server into tblDCAllAccounts of the Enumerator store, one
+    ''' row each, keyed by "\\" and the server name as the pickers read them back. Without
+    ''' blnAppend the server's earlier rows are removed first.
+    ''' </summary>
+    Public Sub CollectUsersAndGroups(ByVal strServerName As String, ByVal strDomainName As String, ByVal strUserName As String, ByVal strPassword As String, ByVal blnAppend As Boolean)
+        Dim objConnection As Object = Nothing
+        Dim objRecordset As Object = Nothing
+        Try
+            Dim strServer As String = strServerName.TrimStart("\"c)
+            Dim strDb As String = objDataHandler.DbName("Enumerator")
+            Dim objServer As System.DirectoryServices.DirectoryEntry
+            If String.IsNullOrEmpty(strUserName) Then
+                objServer = New System.DirectoryServices.DirectoryEntry("WinNT://" & strServer & ",computer")
+            Else
+                objServer = New System.DirectoryServices.DirectoryEntry("WinNT://" & strServer & ",computer", strUserName, strPassword)
+            End If
+            If Not OpenConnection(objConnection, strDb) Then Exit Sub
+            If Not blnAppend Then
+                Dim objCommand As Object = CreateObject("ADODB.Command")
+                objCommand.ActiveConnection = objConnection
+                objCommand.CommandText = "DELETE FROM [tblDCAllAccounts] WHERE [ServerName]=?"
+                objCommand.Parameters.Append(objCommand.CreateParameter("ServerName", 202, 1, Len(strServer) + 2, "\\" & strServer))
+                objCommand.Execute()
+            End If
+            If Not OpenRecordSet(objRecordset, "SELECT * FROM [tblDCAllAccounts] WHERE 1=2", objConnection, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic, CursorLocationEnum.adUseClient) Then Exit Sub
+            Using objServer
+                For Each objChild As System.DirectoryServices.DirectoryEntry In objServer.Children
+                    If objChild.SchemaClassName = "User" OrElse objChild.SchemaClassName = "Group" Then
+                        objRecordset.AddNew()
+                        objRecordset("DomainName").Value = strDomainName
+                        objRecordset("ServerName").Value = "\\" & strServer
+                        objRecordset("Account Name").Value = strServer & "\" & objChild.Name
+                        objRecordset("Account Type").Value = objChild.SchemaClassName
+                        objRecordset.Update()
+                    End If
+                Next
+            End Using
+        Catch ex As Exception
+            WriteToLog(Err.Number, Err.Description, MODULE_NAME, "CollectUsersAndGroups")
+        Finally
+            CloseRecordset(objRecordset)
+            CloseConnection(objConnection)
+        End Try
+    End Sub
+
 End Class
 End Namespace
