@@ -887,7 +887,7 @@ Public Class frmAccLoadDlg
     End Sub
 
     Private Sub rdio_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        If ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationOption.Workstation Then
+        If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
             ADConnectionManager.GetBindingOptions("", False, Nothing, True)
             ReportHelpers.FillTreeWithDomains(tvwUserListServers, False, False, "computers", False)
         End If
@@ -971,7 +971,7 @@ Public Class frmAccLoadDlg
     Private Sub rdio_CheckedChanged_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
             tvwUserListServers.Nodes.Clear()
-            If ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationOption.Workstation Then
+            If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
                 AddDomainsToolbarButton.Visible = True
 
             Else
@@ -987,7 +987,7 @@ Public Class frmAccLoadDlg
     Private Sub tsAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddDomainsToolbarButton.Click
 
 
-        If ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationOption.Workstation Then
+        If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
             ADConnectionManager.GetBindingOptions("", False, Nothing, True)
             ReportHelpers.FillTreeWithDomainsEXWithSeperator(tvwUserListServers, False, False, "computers", False)
         End If
@@ -1519,7 +1519,7 @@ Public Class frmAccLoadDlg
         Try
             tvwUserListServers.Nodes.Clear()
             If ComputerBrowserOption.Checked = True Then
-                ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationOption.Server
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
                 DomainControllersCheckBox.Enabled = False
                 ServersCheckBox.Enabled = False
                 WorkstationsCheckBox.Enabled = False
@@ -1529,7 +1529,7 @@ Public Class frmAccLoadDlg
                 ServersCheckBox.Enabled = True
                 WorkstationsCheckBox.Enabled = True
                 AddDomainsButton.Enabled = True
-                ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationOption.Workstation
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration
 
             End If
             ReportHelpers.FillTreeWithDomainsEXWithSeperator(tvwUserListServers, False, False, "computers", False)

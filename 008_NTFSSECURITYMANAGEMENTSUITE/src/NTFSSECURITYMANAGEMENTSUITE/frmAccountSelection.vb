@@ -255,7 +255,7 @@ Public Class frmAccountSelection
     ''' flag is always cleared for the next opening.
     ''' </summary>
     Private Sub frmAccountSelection_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-        IsInputAlreadyGiven = False
+        ReportHelpers.IsInputAlreadyGiven = False
     End Sub
 
 

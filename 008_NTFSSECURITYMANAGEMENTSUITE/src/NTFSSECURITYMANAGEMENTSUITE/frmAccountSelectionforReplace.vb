@@ -441,9 +441,9 @@ Public Class frmAccountSelectionforReplace
         Try
             ' Only the Access and SQL Server back ends get their tables checked. Any other back
             ' end goes straight to building the grid.
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NtfsSecurityReports.DatabaseType.MSAccess Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NtfsSecurityReports.DatabaseType.SQLServer Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
             Call lvwUserAccountList()

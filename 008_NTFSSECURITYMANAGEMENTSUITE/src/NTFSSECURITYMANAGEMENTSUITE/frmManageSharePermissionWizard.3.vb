@@ -57,7 +57,7 @@ Partial Public Class frmManageSharePermissionWizard
                         Exit Sub
                     Else
                         Add_MsgInStatusMessage("Add New Accounts")
-                        AddNewAccountDB(_inheritanceComboBox.SelectedItem.ToString, _appliesToComboBox.SelectedItem.ToString)
+                        SavePermisisonsForNewAccountsDB(_inheritanceComboBox.SelectedItem.ToString, _appliesToComboBox.SelectedItem.ToString)
                     End If
 
                 ElseIf blnRemoveAccountWithSamePerm Then
@@ -277,5 +277,9 @@ Partial Public Class frmManageSharePermissionWizard
 #End Region
 
 
+    ''' <summary>Shows the rule being applied in the main window's status bar.</summary>
+    Private Sub Add_MsgInStatusMessage(ByVal strMessage As String)
+        My.Forms.MainForm.msg.Text = strMessage
+    End Sub
 End Class
 End Namespace

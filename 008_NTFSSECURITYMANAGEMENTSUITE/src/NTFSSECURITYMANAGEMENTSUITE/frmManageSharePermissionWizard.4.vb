@@ -42,12 +42,10 @@ Partial Public Class frmManageSharePermissionWizard
                                     If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(row.Cells(0).Value, shareServerName) = True Then
                                         rs("Server Name").Value = shareServerName   'If the server name is present then it will be true 
                                     End If
-                                    Dim ntfsReport As New NTFSManagerDataCom.BuiltinReports
-                                    ' If the first lookup returns an empty SID, it is retried
-                                    ' through mGlob with the share row's Tag.
-                                    Dim accountsid As String = ntfsReport.GetAccountSid(row1.Cells(0).Value, shareServerName)
+                                    ' If the first lookup returns an empty SID, it is looked up once more.
+                                    Dim accountsid As String = mGlob.GetAccountSid(row1.Cells(0).Value, shareServerName)
                                     If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(accountsid) Then
-                                        accountsid = mGlob.GetAccountSid(row1.Cells(0).Value, shareServerName, row.Tag)
+                                        accountsid = mGlob.GetAccountSid(row1.Cells(0).Value, shareServerName)
                                     End If
                                     mGlob.WriteToLog(10, row1.Cells(0).Value & "-" & accountsid & "-" & shareServerName, MODULE_NAME, "SavePermisisonsForNewAccountsDB")
 
@@ -131,7 +129,7 @@ Partial Public Class frmManageSharePermissionWizard
                                                 ' Entries are matched by account name only, not by
                                                 ' share, so the first entry in _aceInformationList
                                                 ' for that account supplies the permission and type.
-                                                Dim FinalACl = (From stackPath In _aceInformationList Where stackPath.Account = CType(node, TreeNode).Text).ToList()
+                                                Dim FinalACl = (From stackPath In _aceInformationList Where stackPath.UserName = CType(node, TreeNode).Text).ToList()
                                                 If IsNothing(FinalACl) = False AndAlso FinalACl.Count > 0 Then
                                                     ActualAccess = FinalACl(0).Permission
                                                     AllowORDeny = IIf(FinalACl(0).AllowORDeny, "Allow", "Deny")

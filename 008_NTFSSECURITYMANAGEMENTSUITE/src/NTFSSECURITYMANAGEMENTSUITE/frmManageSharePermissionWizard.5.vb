@@ -13,7 +13,7 @@ Partial Public Class frmManageSharePermissionWizard
     ''' Replaces the contents of tblDeleteAccountsList with one row per ACE entry whose permission
     ''' and Allow/Deny type match the arguments.
     ''' </summary>
-    Private Sub SaveAllAccountsIntoDB(ByVal actionToPerform As String, ByVal mpermisison As String)
+    Private Sub RemoveAccountWithSamePermissionDB(ByVal actionToPerform As String, ByVal mpermisison As String)
         Dim pDB As Object = Nothing
         Dim myRs As Object = Nothing
         Try
@@ -30,7 +30,7 @@ Partial Public Class frmManageSharePermissionWizard
                     For Each row As DataGridViewRow In _shareFoldersGrid.Rows
                         If Not row.Cells(0).Value = Share_folder Then
                             ' ACE entries are matched to the share by UNC path, ignoring case.
-                            Dim lstAccounts = _aceInformationList.Where(Function(itm) String.Equals(itm.ShareUNCPath, row.Cells(0).Value, StringComparison.InvariantCultureIgnoreCase)).ToList()
+                            Dim lstAccounts = _aceInformationList.Where(Function(itm) String.Equals(itm.SharePath, row.Cells(0).Value, StringComparison.InvariantCultureIgnoreCase)).ToList()
                             For Each itm In lstAccounts
                                 Dim names As String = ""
                                 Dim accessType As String = IIf(itm.AllowORDeny = True, "Allow", "Deny")
@@ -103,7 +103,7 @@ Partial Public Class frmManageSharePermissionWizard
                         If Not row.Cells(0).Value = Share_folder Then
                             lstUsers.Clear()
 
-                            lstUsers = _aceInformationList.Where(Function(itm) String.Equals(itm.ShareUNCPath, row.Cells(0).Value, StringComparison.InvariantCultureIgnoreCase)).ToList()
+                            lstUsers = _aceInformationList.Where(Function(itm) String.Equals(itm.SharePath, row.Cells(0).Value, StringComparison.InvariantCultureIgnoreCase)).ToList()
                             If lstUsers.Count > 0 Then
                                 ' Maximum users comes from the first matching ACE entry.
                                 myMaxUser = lstUsers(0).Maximumusers

@@ -203,7 +203,7 @@ Partial Public Class frmManageSharePermissionWizard
     ''' <remarks>
     ''' </remarks>
     ''' -----------------------------------------------------------------------------
-    Private Sub ShowPermissionReport(sender As Object, e As EventArgs) Handles btnGenerateReport.Click
+    Private Sub ShowPermissionReport(sender As Object, e As EventArgs) Handles _revokeButton.Click
         Dim REPORT_WINDOW As frmManagerReport = Nothing
         Dim Arr_Header As New Dictionary(Of String, String)
         Dim sql As String = ""
@@ -352,7 +352,7 @@ Partial Public Class frmManageSharePermissionWizard
                 Case "LoadAccounts"
 
                     If IsNothing(_accessEntries) Then
-                        _accessEntries = New List(Of ACE_Information)
+                        _accessEntries = New List(Of NTFSAuditorManager.ACE_ShareInformation)
                     Else
                         _accessEntries.Clear()
                     End If
@@ -362,7 +362,7 @@ Partial Public Class frmManageSharePermissionWizard
                         _aceInformationList.Clear()
                     End If
 
-                    Dim spermisson As New SharesPermissions()
+                    Dim spermisson As New NTFSAuditorManager.SharesPermissions()
                     statusupdater.OnProcessStatusUpdate("Loading Accounts....")
 
                     For Each rows As DataGridViewRow In _shareFoldersGrid.Rows
@@ -380,7 +380,7 @@ Partial Public Class frmManageSharePermissionWizard
                                 ' gives "data". Paths from which no computer name can be read are
                                 ' skipped.
                                 Dim shareName As String = Path.GetFileName(ShareData.SharePath)
-                                spermisson = New SharesPermissions()
+                                spermisson = New NTFSAuditorManager.SharesPermissions()
                                 spermisson.GetShareSecurityInfo(machineName, shareName, ShareData.SharePath, _accessEntries)
                                 ' Accounts are saved only for shares that returned at least one
                                 ' entry.
@@ -683,5 +683,79 @@ Partial Public Class frmManageSharePermissionWizard
 
 #Region "class and event handler"
 #End Region
+    ''' <summary>Carries a share row (path, "Remove" link, tag) to the grid's thread, where it is added.</summary>
+    Private Class RemovableRowBuilder
+        Public Grid As DataGridView
+        Public AccountName As String
+        Public Tag As String
+        Public RowIndex As Integer
+        Public Sub AddRemovableRow()
+            RowIndex = Grid.Rows.Add()
+            Grid.Rows(RowIndex).Cells(0).Value = AccountName
+            Grid.Rows(RowIndex).Cells(1).Value = "Remove"
+            Grid.Rows(RowIndex).Cells(1).Style.ForeColor = Color.Blue
+            Grid.Rows(RowIndex).Cells(1).Style.Font = New Font("Tahoma", 9.0!, FontStyle.Underline)
+            Grid.Rows(RowIndex).Tag = Tag
+        End Sub
+        Public Sub AddRemovableRowWithTag()
+            AddRemovableRow()
+        End Sub
+    End Class
+
+    ''' <summary>Carries an account row (name, second value, "Remove" link, tag) to the grid's thread.</summary>
+    Private Class AccountRowData
+        Public Grid As DataGridView
+        Public Path As String
+        Public Permission As String
+        Public Tag As String
+        Public RowIndex As Integer
+        Public Sub AddShareRow()
+            RowIndex = Grid.Rows.Add()
+            Grid.Rows(RowIndex).Cells(0).Value = Path
+            Grid.Rows(RowIndex).Cells(1).Value = Permission
+            Grid.Rows(RowIndex).Cells(2).Value = "Remove"
+            Grid.Rows(RowIndex).Cells(2).Style.ForeColor = Color.Blue
+            Grid.Rows(RowIndex).Cells(2).Style.Font = New Font("Tahoma", 9.0!, FontStyle.Underline)
+            Grid.Rows(RowIndex).Tag = Tag
+            Grid.ClearSelection()
+        End Sub
+    End Class
+
+    ''' <summary>A share whose access entries are listed for removal; each entry is put under the share in the account trees on the form's thread.</summary>
+    Private Class AccountRemovalContext
+        Public Wizard As frmManageSharePermissionWizard
+        Public SharePath As String
+        Public Class AccountEntryContext
+            Public Ace As ACE_Information
+            Public Parent As AccountRemovalContext
+            Public Sub RemoveAce()
+                Parent.Wizard.AddUserAccountsToTree(Parent.SharePath, Ace.UserName, Ace.Permission)
+            End Sub
+        End Class
+    End Class
+
+    ''' <summary>Carries a scan profile's account (name, its values) to the grid's thread.</summary>
+    Private Class ProfileRowState
+        Public AddedRowIndex As Integer
+        Public Class ProfileAccountEntry
+            Public Label As String
+            Public Entries As List(Of String)
+            Public Class ProfileRowInvoker
+                Public Data As ProfileAccountEntry
+                Public Owner As ProfileRowState
+                Public Grid As DataGridView
+                Public Sub AddEntryRow()
+                    Owner.AddedRowIndex = Grid.Rows.Add()
+                    Grid.Rows(Owner.AddedRowIndex).Cells(0).Value = Data.Label
+                    Grid.Rows(Owner.AddedRowIndex).Cells(1).Value = Data.Entries(0).ToString()
+                    Grid.Rows(Owner.AddedRowIndex).Cells(2).Value = "Remove"
+                    Grid.Rows(Owner.AddedRowIndex).Cells(2).Style.ForeColor = Color.Blue
+                    Grid.Rows(Owner.AddedRowIndex).Cells(2).Style.Font = New Font("Tahoma", 9.0!, FontStyle.Underline)
+                    Grid.Rows(Owner.AddedRowIndex).Tag = Data.Entries(1).ToString()
+                    Grid.ClearSelection()
+                End Sub
+            End Class
+        End Class
+    End Class
 End Class
 End Namespace

@@ -323,7 +323,7 @@ Partial Public Class frmManageSharePermissionWizard
 
     End Sub
 
-    Private Sub ChooseSharesClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles _addSharesButton.Click
+    Private Sub ChooseSharesClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles _selectAllButton.Click
         On Error Resume Next
 
         Dim dResult As DialogResult = Nothing
@@ -334,7 +334,7 @@ Partial Public Class frmManageSharePermissionWizard
         _evaluationLimitShown = False
         _searchInfo.EnableApplyToOption = False
         _searchInfo.OperationMode = True
-        _searchInfo.HostSelectionDescriptionType = NTFSSecurityManagementSuiteCommon.SearchInfo.PowerExportActionEnum.ManageSharePermission
+        _searchInfo.HostSelectionDescriptionType = NTFSSecurityManagementSuiteCommon.SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
         My.Forms.frmEnterpriseWithShares.gobjReportInfo = _searchInfo
         dResult = My.Forms.frmEnterpriseWithShares.ShowDialog()
         If dResult = DialogResult.Cancel Then

@@ -505,7 +505,7 @@ Partial Public Class frmManageSharePermissionWizard
     ''' "Everyone" is accepted in any case without validation. Any other name must pass
     ''' IsValidAccountName. Empty input counts as invalid and shows the format message.
     ''' </summary>
-    Private Sub OnAddAccountClick(ByVal sender As Object, ByVal e As EventArgs) Handles btnAddAccount.Click
+    Private Sub OnAddAccountClick(ByVal sender As Object, ByVal e As EventArgs) Handles _clearSelectionButton.Click
         Dim lblnValidUser As Boolean
         Dim lstrUserName As String = String.Empty
 
@@ -544,7 +544,7 @@ Partial Public Class frmManageSharePermissionWizard
     ''' <summary>
     ''' Removes the selected accounts, moving the selection in the same way as RemoveListItem.
     ''' </summary>
-    Private Sub OnRemoveMultipleClick(ByVal sender As Object, ByVal e As EventArgs) Handles btnRemovemultiple.Click
+    Private Sub OnRemoveMultipleClick(ByVal sender As Object, ByVal e As EventArgs) Handles _loadAccountsButton.Click
         Dim lintSelIndex As Integer = 0
 
         Try
@@ -580,5 +580,9 @@ Partial Public Class frmManageSharePermissionWizard
 
 #End Region
 
+    ''' <summary>The invalid-path message, shown on the form's thread.</summary>
+    Private Sub ShowInvalidSharePathMessage()
+        MsgBox("The share UNC path is incorrect.", MsgBoxStyle.Exclamation, GStr_MsgCap)
+    End Sub
 End Class
 End Namespace

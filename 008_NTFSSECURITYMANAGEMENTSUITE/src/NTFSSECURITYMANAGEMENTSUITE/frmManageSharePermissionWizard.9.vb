@@ -195,7 +195,7 @@ Partial Public Class frmManageSharePermissionWizard
         End Try
     End Sub
 
-    Private Sub OnSpecifyAccountsHelpClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles _specifyAccountsHelp.Click
+    Private Sub OnSpecifyAccountsHelpClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles _refreshButton.Click
         ShowToolTip("Enter user or group account names for which you" & vbCrLf & "would like to Replace permissions in the files/folders. " & vbCrLf & vbCrLf & "Example. " & vbCrLf & "For Builtin account, BUILTIN\Administrators" & vbCrLf & "For domain account, <Domain Name>\<Account Name>" & vbCrLf & "For Local account, <Server Name>\<Account name>", _accountFilterBox, "Specify User/Group Accounts", ToolTipIcon.Info)
     End Sub
 

@@ -87,16 +87,11 @@ Partial Public Class frmManageSharePermissionWizard
     '    '******************************************************************************************************************************************************************
     '    '* Lists to store ACE information
     '    '*****************************************************************************************************************************************************************
-    Dim _accessEntries As List(Of ACE_Information)
+    Dim _accessEntries As List(Of NTFSAuditorManager.ACE_ShareInformation)
     ''' <summary>
     ''' This list and _accessEntries have no initializer, so they are Nothing until assigned.
     ''' </summary>
     Dim _aceInformationList As List(Of ACE_Information)
-    ''' <summary>
-    ''' This text quotes the link caption, so keep it in step with Share_folder.
-    ''' </summary>
-    Private Const ShareSelectionHelp = "Use the link 'Click here to add share(s)' to add the name of the specific share(s). " & _
-                                   "This will bring up a dialog to input shares in several different ways. After selection, your list of share(s) will be displayed here."
     ''' <summary>
     ''' This stays Nothing until assigned, so check it before use.
     ''' </summary>

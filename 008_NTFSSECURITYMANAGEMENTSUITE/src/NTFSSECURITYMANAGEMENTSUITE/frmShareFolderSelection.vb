@@ -81,7 +81,7 @@ Public Class frmShareFolderSelection
         blnBlockKeyDownEvent = False
         If SharesTree.SelectedNode IsNot Nothing Then
             If SharesTree.SelectedNode.ImageKey <> "Report" Then
-                blnBlockKeyDownEvent = IgnoreKeyboardInputForNodeSelection(intKeyCode)
+                blnBlockKeyDownEvent = ReportHelpers.IgnoreKeyboardInputForNodeSelection(intKeyCode)
                 If blnBlockKeyDownEvent = False Then
                     intKeyCode = Nothing
                     trvNode = SharesTree.SelectedNode
@@ -177,11 +177,11 @@ Public Class frmShareFolderSelection
 
     Private Sub frmShareFolderSelection_Activated(sender As Object, e As EventArgs) Handles Me.Activated
         If Me.ReportInfo.ReportName = "Report255" And Me.ReportInfo.IsSearchLoaded = False Then
-            If IsInputAlreadyGiven = False Then
+            If ReportHelpers.IsInputAlreadyGiven = False Then
                 If Me.Visible Then
                     On Error Resume Next
                     If Me.SharesTree.Nodes.Count = 0 Then
-                        IsInputAlreadyGiven = True
+                        ReportHelpers.IsInputAlreadyGiven = True
                     End If
                 End If
             End If
@@ -299,10 +299,10 @@ Public Class frmShareFolderSelection
     Private Sub cmdAddServer_Click(sender As Object, e As EventArgs) Handles AddComputersButton.Click
 
         On Error Resume Next
-        IsInputAlreadyGiven = True
+        ReportHelpers.IsInputAlreadyGiven = True
 
         'Show the host selection form
-        Me.ReportInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.enumFolderwithUserGiven
+        Me.ReportInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
         Me.ReportInfo.EnumObjectType = "Reports-Enumeration-Shares"
         My.Forms.EnterpriseSelectionForm.gobjReportInfo = OBJReportInfo
         My.Forms.EnterpriseSelectionForm.ShowDialog()
@@ -551,11 +551,11 @@ Public Class frmShareFolderSelection
         Dim strReadRes As String
         Dim mColHosts As List(Of String)
         Dim intReportNum As Short
-        intReportNum = CShort(Replace(REPORT_ID, "Report", ""))
+        intReportNum = CShort(Replace(ReportHelpers.REPORT_ID, "Report", ""))
 
         If intReportNum < 220 Then
             mColHosts = New List(Of String)
-            GetHostsforReps(REPORT_ID, mColHosts)
+            GetHostsforReps(ReportHelpers.REPORT_ID, mColHosts)
             Cursor.Current = Cursors.WaitCursor
             If blnIsRefresh = False Then
                 strTaskName = CStr("Reports-Enumeration-Shares")
@@ -589,7 +589,7 @@ Public Class frmShareFolderSelection
         Dim intReportNum As Short
 
         colSharedFoldersInfo = New Collection
-        intReportNum = CShort(Replace(REPORT_ID, "Report", ""))
+        intReportNum = CShort(Replace(ReportHelpers.REPORT_ID, "Report", ""))
 
         If intReportNum > 220 Then
             mColHosts = New List(Of String)
@@ -1057,7 +1057,7 @@ Public Class frmShareFolderSelection
         If colSharedFoldersInfo Is Nothing Then
             colSharedFoldersInfo = New Collection
         End If
-        intReportNum = CShort(Replace(REPORT_ID, "Report", ""))
+        intReportNum = CShort(Replace(ReportHelpers.REPORT_ID, "Report", ""))
 
         'We have to Process only 2.2 version of reports
         If intReportNum > 220 Then

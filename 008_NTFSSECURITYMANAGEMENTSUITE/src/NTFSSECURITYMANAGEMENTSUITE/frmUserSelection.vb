@@ -472,7 +472,7 @@ Public Class frmUserSelection
         Try
             Dim objScanProfileDialog As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogResultEnum
             Dim lastScanproflesCall As Boolean
-            lastScanproflesCall = InvokeScanProfileMgr(NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogStyleEnum.ACTION_MODIFY, objScanProfileDialog, Nothing, "IsMissing", "IsMissing")
+            lastScanproflesCall = InvokeScanProfileMgr(NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogStyleEnum.spDialogStyleApplyCancel, objScanProfileDialog, Nothing, "IsMissing", "IsMissing")
             ' Nodes(key) returns Nothing for a missing key, so without a "SCANROOTSlash" root this
             ' ends in the logged exception. The tree is rebuilt whatever was chosen in the
             ' manager.
@@ -746,7 +746,7 @@ Public Class frmUserSelection
 
             If ComputerBrowserOption.Checked = True Then
 
-                ADConnectionManager.EnumerationMode = ADConnectionManager.SCANMODE.NetBrowser
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
 
                 DomainControllersCheckBox.Enabled = False
                 ServersCheckBox.Enabled = False
@@ -768,7 +768,7 @@ Public Class frmUserSelection
                 ServersCheckBox.Checked = ADConnectionManager.IsADServers
                 DomainControllersCheckBox.Checked = ADConnectionManager.IsADDomainControllers
 
-                ADConnectionManager.EnumerationMode = ADConnectionManager.SCANMODE.ActiveDirectory
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration
 
             End If
 
@@ -1439,9 +1439,9 @@ lblExit:
                             ' The chosen mode and the AD flags are saved to
                             ' Settings\SQLServerDetails.xml only when OK is pressed with the
                             ' network option active.
-                            ADConnectionManager.EnumerationMode = ADConnectionManager.SCANMODE.NetBrowser
+                            ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
                         ElseIf ActiveDirectoryOption.Checked = True Then
-                            ADConnectionManager.EnumerationMode = ADConnectionManager.SCANMODE.ActiveDirectory
+                            ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration
                         End If
 
                         CheckandCreateDatabaseSettings(Path.Combine(CurrentPath("Settings", True), "SQLServerDetails.xml"), "MDB", False, "", "", ADConnectionManager.EnumerationMode, False, ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, "ShowAll",
@@ -1886,7 +1886,7 @@ lblExit:
             If UsersDomainLoaded = False Then
                 Call GetEnumSettings()
 
-                If ADConnectionManager.EnumerationMode = ADConnectionManager.SCANMODE.NetBrowser Then
+                If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                     ' ComputerBrowserOption is checked in the designer, so setting it again raises
                     ' no CheckedChanged; the explicit clear and fill below covers that case.
                     ' Checking ActiveDirectoryOption instead raises CheckedChanged on both
