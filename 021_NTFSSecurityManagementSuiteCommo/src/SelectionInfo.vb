@@ -94,6 +94,7 @@ Public Class PermissionManagerinfo
     Public Property ReplaceLeafNodes As Boolean
     Public Property ReplaceonNlevel As Boolean
     Public Property ReplaceUptoNlevel As Boolean
+    Public Property ReplaceSuffix As String = String.Empty
     Public Property ReplaceafterNlevel As Boolean
     Public Property ReplacePermissionsReport As Boolean
     Public Property ReplacePermissionsEntries As Dictionary(Of List(Of String), List(Of String)) = New Dictionary(Of List(Of String), List(Of String))
