@@ -166,17 +166,17 @@ Partial Public Class frmReplacePermissionsWizard
 
             ' Access and SQL Server use different table names and helper calls. If the backend is
             ' neither, blnConnection stays False and nothing is written.
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseOptions.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objDBConnection = CreateObject("ADODB.Connection")
                 blnConnection = NtfsSecurityReports.ReportHelpers.OpenConnection(objDBConnection, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Permission Manager"))
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseOptions.MSSQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnConnection = NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(objDBConnection, NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
 
             If blnConnection = True Then
                 strTempReportName = strTaskName
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseOptions.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     ' 128 is the ADO adExecuteNoRecords option, so no recordset is built for the
                     ' delete. The delete is limited to this task and object type, so other object
@@ -185,7 +185,7 @@ Partial Public Class frmReplacePermissionsWizard
                     objList = CreateObject("ADODB.Recordset")
                     blnListUpdated = NtfsSecurityReports.ReportHelpers.OpenRecordSet(objList, "Select * from tblReplaceHostsListForObjectEnum where 1=2", objDBConnection, NtfsSecurityReports.ReportHelpers.CursorTypes.adOpenForwardOnly, NtfsSecurityReports.ReportHelpers.LockTypes.adLockOptimistic)
 
-                ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseOptions.MSSQL Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     objDBConnection.Execute("Delete from [PermissionManagertblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectName), , CShort(128))
                     blnListUpdated = OpenRecordsetEx(objDBConnection, objList, "Select * from [PermissionManagertblReplaceHostsListForObjectEnum] where 1=2")
 
@@ -207,7 +207,7 @@ Partial Public Class frmReplacePermissionsWizard
 
                     ' Access recordsets and connections are closed with the Access helpers and SQL
                     ' Server ones with the Ex helpers, matching how each was opened.
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseOptions.MSACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         NtfsSecurityReports.ReportHelpers.CloseRecordset(objList, True)
                     Else
                         NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(objList)
@@ -216,7 +216,7 @@ Partial Public Class frmReplacePermissionsWizard
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseOptions.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     NtfsSecurityReports.ReportHelpers.CloseConnection(objDBConnection)
                 Else
                     NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(objDBConnection)
@@ -250,10 +250,10 @@ Partial Public Class frmReplacePermissionsWizard
         blnConnection = False
         blnListUpdated = False
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseOptions.MSACCESS Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objDBConnection = CreateObject("ADODB.Connection")
             blnConnection = NtfsSecurityReports.ReportHelpers.OpenConnection(objDBConnection, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Permission Manager"))
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseOptions.MSSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             blnConnection = NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(objDBConnection, NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
         End If
 
@@ -262,14 +262,14 @@ Partial Public Class frmReplacePermissionsWizard
 
             strReportName = strTaskName
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseOptions.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 objDBConnection.Execute("Delete from [tblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectName), , CShort(128))
 
                 objList = CreateObject("ADODB.Recordset")
                 blnListUpdated = NtfsSecurityReports.ReportHelpers.OpenRecordSet(objList, "Select * from tblReplaceHostsListForObjectEnum where 1=2", objDBConnection, NtfsSecurityReports.ReportHelpers.CursorTypes.adOpenForwardOnly, NtfsSecurityReports.ReportHelpers.LockTypes.adLockOptimistic)
 
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseOptions.MSSQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 objDBConnection.Execute("Delete from [PermissionManagertblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectName), , CShort(128))
                 blnListUpdated = OpenRecordsetEx(objDBConnection, objList, "Select * from [PermissionManagertblReplaceHostsListForObjectEnum] where 1=2")
@@ -296,7 +296,7 @@ Partial Public Class frmReplacePermissionsWizard
                     objList.Update()
                 Next
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseOptions.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     NtfsSecurityReports.ReportHelpers.CloseRecordset(objList, True)
                 Else
                     NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(objList)
@@ -305,7 +305,7 @@ Partial Public Class frmReplacePermissionsWizard
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseOptions.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 NtfsSecurityReports.ReportHelpers.CloseConnection(objDBConnection)
             Else
                 NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(objDBConnection)

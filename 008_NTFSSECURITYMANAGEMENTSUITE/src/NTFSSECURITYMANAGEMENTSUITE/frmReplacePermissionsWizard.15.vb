@@ -6,7 +6,6 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
 Partial Public Class frmReplacePermissionsWizard
     Inherits System.Windows.Forms.Form
 
-    Private Property mobjProcessingDialog As ProgressDialogController
 
     ''' <summary>
     ''' Replaces the saved accounts for strTaskName. The server for each row comes from the Tag of

@@ -144,7 +144,7 @@ Partial Public Class frmReplacePermissionsWizard
         _permissionManagerInfo.ApplySubFiles = IIf(IncludeSubfoldersCheckBox.CheckState = CheckState.Checked, True, False)
 
         'Unlock window
-        LockWindowUpdate(0)
+        ReportHelpers.LockWindowUpdate(0)
 
         ' DialogResult becomes OK only when every step above finished. On an error the handler
         ' skips this line, so the caller sees no OK while _permissionManagerInfo may already be
@@ -156,7 +156,7 @@ Partial Public Class frmReplacePermissionsWizard
 ErrExit:
 
         Cursor.Current = Cursors.Default
-        LockWindowUpdate(0)
+        ReportHelpers.LockWindowUpdate(0)
 
         Exit Sub
 ErrHandler:
@@ -230,11 +230,11 @@ ErrHandler:
         Try
 
             Cursor.Current = Cursors.WaitCursor
-            If BackEndDatabase = ConnectionType.msaccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 cons = CreateObject("ADODB.Connection")
-                blnConStatus = OpenConnection(cons, StartupModule.GObj_DataHandler.DbName("Power Search"))
-            ElseIf BackEndDatabase = ConnectionType.sqlserver Then
-                blnConStatus = OpenDBConnectionEx(cons, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                blnConStatus = ReportHelpers.OpenConnection(cons, StartupModule.GObj_DataHandler.DbName("Power Search"))
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+                blnConStatus = ReportHelpers.OpenDBConnectionEx(cons, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 strTableName = StartupModule.GObj_DataHandler.GetTableResName("Power Search")
             End If
 
@@ -246,10 +246,10 @@ ErrHandler:
                         Quotes(strEnumObjectType)
 
             If blnConStatus = True Then
-                If BackEndDatabase = ConnectionType.msaccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsSearhPaths = CreateObject("ADODB.Recordset")
-                    blnSearchStatus = OpenRecordSet(rsSearhPaths, strSQL, cons, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
-                ElseIf BackEndDatabase = ConnectionType.sqlserver Then
+                    blnSearchStatus = ReportHelpers.OpenRecordSet(rsSearhPaths, strSQL, cons, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     blnSearchStatus = OpenRecordsetEx(cons, rsSearhPaths, strSQL)
                 End If
 
@@ -282,21 +282,21 @@ ErrHandler:
                         rsSearhPaths.MoveNext()
                     Loop
 
-                    If BackEndDatabase = ConnectionType.msaccess Then
-                        CloseRecordset(rsSearhPaths, True)
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                        ReportHelpers.CloseRecordset(rsSearhPaths, True)
                     Else
-                        CloseRecordsetEx(rsSearhPaths)
+                        ReportHelpers.CloseRecordsetEx(rsSearhPaths)
                     End If
                 End If
-                If BackEndDatabase = ConnectionType.msaccess Then
-                    CloseConnection(cons)
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    ReportHelpers.CloseConnection(cons)
                 Else
-                    CloseDBConnectionEx(cons)
+                    ReportHelpers.CloseDBConnectionEx(cons)
                 End If
             End If
 
             ' The window lock and cursor are reset only when no exception occurred.
-            LockWindowUpdate(0)
+            ReportHelpers.LockWindowUpdate(0)
 
             Cursor.Current = Cursors.Default
 
@@ -320,18 +320,18 @@ ErrHandler:
 
         lstView.Items.Clear()
 
-        If BackEndDatabase = ConnectionType.msaccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             cons = CreateObject("ADODB.Connection")
-            blnConStatus = OpenConnection(cons, strDBName)
-        ElseIf BackEndDatabase = ConnectionType.sqlserver Then
-            blnConStatus = OpenDBConnectionEx(cons, strDBName)
+            blnConStatus = ReportHelpers.OpenConnection(cons, strDBName)
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+            blnConStatus = ReportHelpers.OpenDBConnectionEx(cons, strDBName)
         End If
 
         If blnConStatus = True Then
-            If BackEndDatabase = ConnectionType.msaccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rsSearhPaths = CreateObject("ADODB.Recordset")
-                blnSearchStatus = OpenRecordSet(rsSearhPaths, "Select * from [tblAccountsList] where [TaskName] = " & Quotes(strFileName), cons, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
-            ElseIf BackEndDatabase = ConnectionType.sqlserver Then
+                blnSearchStatus = ReportHelpers.OpenRecordSet(rsSearhPaths, "Select * from [tblAccountsList] where [TaskName] = " & Quotes(strFileName), cons, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' The SQL Server store uses a prefixed table name. The Access store uses the plain
                 ' name.
                 blnSearchStatus = OpenRecordsetEx(cons, rsSearhPaths, "Select * from [PowerSearchtblAccountsList] where [TaskName] = " & Quotes(strFileName))
@@ -345,16 +345,16 @@ ErrHandler:
                     objItem.Tag = rsSearhPaths("ServerName").Value
                     rsSearhPaths.MoveNext()
                 Loop
-                If BackEndDatabase = ConnectionType.msaccess Then
-                    CloseRecordset(rsSearhPaths, True)
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    ReportHelpers.CloseRecordset(rsSearhPaths, True)
                 Else
-                    CloseRecordsetEx(rsSearhPaths)
+                    ReportHelpers.CloseRecordsetEx(rsSearhPaths)
                 End If
             End If
-            If BackEndDatabase = ConnectionType.msaccess Then
-                CloseConnection(cons)
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                ReportHelpers.CloseConnection(cons)
             Else
-                CloseDBConnectionEx(cons)
+                ReportHelpers.CloseDBConnectionEx(cons)
             End If
         End If
     End Sub
@@ -366,9 +366,9 @@ ErrHandler:
 
         Dim SQLCommand As String = String.Empty
 
-        If BackEndDatabase = ConnectionType.msaccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             SQLCommand = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = ?"
-        ElseIf BackEndDatabase = ConnectionType.sqlserver Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             SQLCommand = "Select [Account Name],[Account Type],[ServerName] from [" + strDBName + "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = @ServerName"
         End If
 
@@ -382,7 +382,7 @@ ErrHandler:
         ' previous server's accounts.
         objgrdview.DataSource = Nothing
 
-        If BackEndDatabase = ConnectionType.msaccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If OpenOLEDBConnection(conn, strDBName) = True Then
                 da = New OleDbDataAdapter(SQLCommand, conn)
                 ' OleDb binds the "?" marker by position, so the parameter name is ignored and
@@ -396,8 +396,8 @@ ErrHandler:
 
             CloseOLEDBConnection(conn)
 
-        ElseIf BackEndDatabase = ConnectionType.sqlserver Then
-            If OpenSQLConnection(conn1, "") = True Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+            If ReportHelpers.OpenSQLConnection(conn1, "") = True Then
                 da1 = New SqlDataAdapter(SQLCommand, conn1)
                 da1.SelectCommand.Parameters.AddWithValue("@ServerName", "\\" & strServerName)
                 ds = New DataSet()
@@ -405,7 +405,7 @@ ErrHandler:
                 objgrdview.DataSource = ds.Tables("ResultTable")
                 da1 = Nothing
             End If
-            CloseSQLConnection(conn1, False)
+            ReportHelpers.CloseSQLConnection(conn1, False)
 
         End If
     End Sub
@@ -431,23 +431,23 @@ ErrHandler:
         ' The first half lists accounts nested inside local groups. The second lists direct group
         ' entries. UNION removes rows repeated across both. Both halves keep only the selected
         ' types with Available = 'No'.
-        Dim SQL As String = " Select Distinct A.[Account Name] as [Account Name],A.[Account Type] as [Account Type] From [" & GetTableResName(strFileName) & "_tblObjectEnumGrpMemberUsers] A " & _
-                            " Inner Join [" & GetTableResName(strFileName) & "_tblObjectEnumGroupMemberships] B " & _
+        Dim SQL As String = " Select Distinct A.[Account Name] as [Account Name],A.[Account Type] as [Account Type] From [" & StartupModule.GObj_DataHandler.GetTableResName(strFileName) & "_tblObjectEnumGrpMemberUsers] A " & _
+                            " Inner Join [" & StartupModule.GObj_DataHandler.GetTableResName(strFileName) & "_tblObjectEnumGroupMemberships] B " & _
                             " on A.[SubGroup] = B.[Group Name] " & _
                             " Where B.[Member Type] = 'Local Group' " & _
                             " And A.[Account Type] In (" & QryGroups & ")" & _
                             " And A.[Available] = 'No' " & _
                             " Union " & _
                             " Select [Group Name] as [Account Name], [Member Type] as [Account Type] " & _
-                            " from [" & GetTableResName(strFileName) & "_tblObjectEnumGroupmemberships] " & _
+                            " from [" & StartupModule.GObj_DataHandler.GetTableResName(strFileName) & "_tblObjectEnumGroupmemberships] " & _
                             " Where [Member Type] In (" & QryGroups & ")" & _
                             " And [Available] = 'No' "
 
         Dim dtChangeParent As New DataTable()
         ' Only SQL Server fills the table. With Access, dtChangeParent stays empty and no items
         ' are added.
-        If BackEndDatabase = ConnectionType.sqlserver Then
-            dtChangeParent = GetDataTableBySQL(SQL, StartupModule.GObj_DataHandler.DbName)
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+            dtChangeParent = GetDataTableBySQL(SQL, strDBName)
         End If
 
         Dim objItem As Object
@@ -487,5 +487,28 @@ ErrHandler:
 
     End Sub
 
+    ''' <summary>The rows a query returns from the SQL Server database strDBName (an empty table when it cannot be opened).</summary>
+    Private Function GetDataTableBySQL(ByVal strSQL As String, ByVal strDBName As String) As DataTable
+        Dim objCn As System.Data.SqlClient.SqlConnection = Nothing
+        Dim dtResult As New DataTable
+        If mGlob.OpenSQLConnection(objCn, strDBName) Then
+            dtResult = mGlob.OpenDataTableWithQuery(strSQL, objCn, "GetDataTableBySQL")
+            mGlob.CloseSQLConnection(objCn)
+        End If
+        Return dtResult
+    End Function
+
+    ''' <summary>The account list's image index for a display category: 0 users, 1 local groups, 2 domain groups; AccountType gets the same number.</summary>
+    Private Function DoObjIcon(ByVal strAccountType As String, ByRef AccountType As Integer) As Integer
+        Select Case strAccountType
+            Case "Local Groups"
+                AccountType = 1
+            Case "Domain Groups"
+                AccountType = 2
+            Case Else
+                AccountType = 0
+        End Select
+        Return AccountType
+    End Function
 End Class
 End Namespace

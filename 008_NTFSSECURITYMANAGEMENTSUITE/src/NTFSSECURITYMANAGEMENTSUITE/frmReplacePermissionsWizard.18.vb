@@ -215,7 +215,7 @@ Partial Public Class frmReplacePermissionsWizard
     ''' checks neither.
     ''' </summary>
     Private Sub CollectUsersAndGroupsForDomain(ByVal strUserName As String, ByVal strDatabaseName As String)
-        Dim Collector As Enumerator
+        Dim Collector As NTFSChangeAuditorAnalyser.Enumerator
         Dim strUName As String
         Dim strPWD As String
         Try
@@ -224,7 +224,7 @@ Partial Public Class frmReplacePermissionsWizard
             StartupModule.GObj_DataHandler.GStr_Resource = "Reports"
             StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
 
-            Collector = New Enumerator
+            Collector = New NTFSChangeAuditorAnalyser.Enumerator
 
             Collector.GObj_DataHandler = StartupModule.GObj_DataHandler
             Collector.ConnectionMGRObject = NTFSSecurityManagementSuiteCommon.mVariables.gobjConnectionMGR
@@ -256,7 +256,7 @@ Partial Public Class frmReplacePermissionsWizard
     ''' there is none, which counts as False.
     ''' </summary>
     Private Sub CollectPrincipalAccounts(ByVal strDatabaseName As String)
-        Dim Collector As Enumerator
+        Dim Collector As NTFSChangeAuditorAnalyser.Enumerator
         Dim strUName As String
         Dim strPWD As String
         Dim ldTemp As Int16
@@ -268,7 +268,7 @@ Partial Public Class frmReplacePermissionsWizard
             StartupModule.GObj_DataHandler.GStr_Resource = "Power Search"
             StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
 
-            Collector = New Enumerator
+            Collector = New NTFSChangeAuditorAnalyser.Enumerator
 
             Collector.GObj_DataHandler = StartupModule.GObj_DataHandler
 
@@ -541,5 +541,23 @@ Partial Public Class frmReplacePermissionsWizard
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmReplacePermissionWizard", "SelectSubNodePermissions")
         End Try
     End Sub
+    ''' <summary>Carries an account row (account, location, "Remove" link, tag) to the grid's thread, where it is added.</summary>
+    Private Class ShareRowWriter
+        Public Grid As DataGridView
+        Public Name As String
+        Public Location As String
+        Public RowTag As String
+        Public RowIndex As Integer
+        Public Sub AddShareRow()
+            RowIndex = Grid.Rows.Add
+            Grid.Rows(RowIndex).Cells(0).Value = Name
+            Grid.Rows(RowIndex).Cells(1).Value = Location
+            Grid.Rows(RowIndex).Cells(2).Value = "Remove"
+            Grid.Rows(RowIndex).Cells(2).Style.ForeColor = Drawing.Color.Blue
+            Grid.Rows(RowIndex).Cells(2).Style.Font = New Drawing.Font("Tahoma", 9, FontStyle.Underline)
+            Grid.Rows(RowIndex).Tag = RowTag
+            Grid.ClearSelection()
+        End Sub
+    End Class
 End Class
 End Namespace

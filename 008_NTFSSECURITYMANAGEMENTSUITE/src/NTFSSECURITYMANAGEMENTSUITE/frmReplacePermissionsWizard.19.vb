@@ -155,7 +155,7 @@ Partial Public Class frmReplacePermissionsWizard
 
         Dim allDomainNameAndUserNamePasswordList As New List(Of DomainUserNameandPasswordInfo)
         Dim DomUserInfoObj As DomainUserNameandPasswordInfo
-        Dim objAffectedSharesList As NTFSManagerAnalyser.Enumerator
+        Dim objAffectedSharesList As NTFSChangeAuditorAnalyser.Enumerator
 
 
         If ADConnectionManager.BackEndDatabase = 0 Then
@@ -165,7 +165,7 @@ Partial Public Class frmReplacePermissionsWizard
             blnResult = ReportHelpers.OpenDBConnectionEx(conRatk, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             varTableRes = StartupModule.GObj_DataHandler.GetTableResName("Permission Manager")
         End If
-        objAffectedSharesList = New NTFSManagerAnalyser.Enumerator
+        objAffectedSharesList = New NTFSChangeAuditorAnalyser.Enumerator
 
         If blnResult = True Then
             If ADConnectionManager.BackEndDatabase = 0 Then
@@ -244,7 +244,7 @@ Partial Public Class frmReplacePermissionsWizard
         MyBase.OnLoad(e)
     End Sub
 
-    Private Sub GenerateReplaceReport(ByVal sender As Object, ByVal e As EventArgs) Handles LR5v1.Click
+    Private Sub GenerateReplaceReport(ByVal sender As Object, ByVal e As EventArgs) Handles HelpButton.Click
         Dim objBR As NTFSManagerAnalyser.PermissionAnalyser = Nothing
         Dim objBRinfo As NTFSSecurityManagementSuiteCommon.PermissionManagerinfo = Nothing
         Dim objFRM As frmManagerReport = Nothing
@@ -301,7 +301,7 @@ Partial Public Class frmReplacePermissionsWizard
         objFRM.BringToFront()
     End Sub
 
-    Private Sub AddAccountToList(ByVal sender As Object, ByVal e As EventArgs) Handles mua.Click
+    Private Sub AddAccountToList(ByVal sender As Object, ByVal e As EventArgs) Handles RunButton.Click
         Dim blnIsvalidAccountName As Boolean
         Dim strUserAccountName As String
         Dim blnItemPresent As Boolean
@@ -360,7 +360,7 @@ Partial Public Class frmReplacePermissionsWizard
         End Try
     End Sub
 
-    Private Sub BrowseAndAddUsers(ByVal sender As Object, ByVal e As EventArgs) Handles mty.Click
+    Private Sub BrowseAndAddUsers(ByVal sender As Object, ByVal e As EventArgs) Handles StopButton.Click
         Dim objImpUsers As New frmAccLoadDlg
         Dim DlgResult As DialogResult = DialogResult.None
         Try

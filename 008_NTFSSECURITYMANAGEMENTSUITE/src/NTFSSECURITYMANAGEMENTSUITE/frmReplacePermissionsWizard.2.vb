@@ -559,12 +559,12 @@ Partial Public Class frmReplacePermissionsWizard
         If ISEmpty(strReportID) = False Or ISEmpty(strTaskName) = False Then
             If ADConnectionManager.BackEndDatabase = 0 Then
                 objAdoConnection = CreateObject("ADODB.Connection")
-                blnOpenConnection = OpenConnection(objAdoConnection, strDBFullPath)
+                blnOpenConnection = ReportHelpers.OpenConnection(objAdoConnection, strDBFullPath)
                 ' Access tables carry no resource prefix, so the table name is used bare. The SQL
                 ' Server path keeps the prefix passed in.
                 strResName = String.Empty
             Else
-                blnOpenConnection = OpenDBConnectionEx(objAdoConnection, strDBFullPath)
+                blnOpenConnection = ReportHelpers.OpenDBConnectionEx(objAdoConnection, strDBFullPath)
             End If
 
 
@@ -588,7 +588,7 @@ Partial Public Class frmReplacePermissionsWizard
                 strQuery = strQuery & strConditionalExpression
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     objRecSet = CreateObject("ADODB.Recordset")
-                    blnOpenRecSet = OpenRecordSet(objRecSet, strQuery, objAdoConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
+                    blnOpenRecSet = ReportHelpers.OpenRecordSet(objRecSet, strQuery, objAdoConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
                 Else
                     blnOpenRecSet = OpenRecordsetEx(objAdoConnection, objRecSet, strQuery)
                 End If
@@ -599,15 +599,15 @@ Partial Public Class frmReplacePermissionsWizard
                         blnHideIdenticalPermissions = IIf(objRecSet("Hide Identical Permissions").Value = "Y", True, False)
                     End If
                     If ADConnectionManager.BackEndDatabase = 0 Then
-                        CloseRecordset(objRecSet, True)
+                        ReportHelpers.CloseRecordset(objRecSet, True)
                     Else
-                        CloseRecordsetEx(objRecSet)
+                        ReportHelpers.CloseRecordsetEx(objRecSet)
                     End If
                 End If
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    CloseConnection(objAdoConnection)
+                    ReportHelpers.CloseConnection(objAdoConnection)
                 Else
-                    CloseDBConnectionEx(objAdoConnection)
+                    ReportHelpers.CloseDBConnectionEx(objAdoConnection)
                 End If
             End If
         End If
@@ -617,16 +617,16 @@ Partial Public Class frmReplacePermissionsWizard
 ExitHandler:
         If objRecSet Is Nothing = False Then
             If ADConnectionManager.BackEndDatabase = 0 Then
-                CloseRecordset(objRecSet, True)
+                ReportHelpers.CloseRecordset(objRecSet, True)
             Else
-                CloseRecordsetEx(objRecSet)
+                ReportHelpers.CloseRecordsetEx(objRecSet)
             End If
         End If
         If objAdoConnection Is Nothing = False Then
             If ADConnectionManager.BackEndDatabase = 0 Then
-                CloseConnection(objAdoConnection)
+                ReportHelpers.CloseConnection(objAdoConnection)
             Else
-                CloseDBConnectionEx(objAdoConnection)
+                ReportHelpers.CloseDBConnectionEx(objAdoConnection)
             End If
         End If
         Exit Sub

@@ -93,7 +93,7 @@ Partial Public Class frmReplacePermissionsWizard
     ''' <summary>
     ''' Displays tooltip for the account to copy permissions from
     ''' </summary>
-    Private Sub ShowCopyFromAccountTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles CopyFromAccountHelp.Click
+    Private Sub ShowCopyFromAccountTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles RefreshButton.Click
 
         ShowToolTip("Enter user or group account name for which you" & vbCrLf & _
                     "would like to copy permissions From." & vbCrLf & vbCrLf & _
@@ -107,7 +107,7 @@ Partial Public Class frmReplacePermissionsWizard
     ''' <summary>
     ''' Displays tooltip for replace accounts
     ''' </summary>
-    Private Sub ShowReplaceAccountsTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles ReplaceAccountsHelp.Click
+    Private Sub ShowReplaceAccountsTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles LoadButton.Click
 
         ShowToolTip("Enter user or group account names for which you" & vbCrLf & _
                     "would like to Replace permissions in the files/folders. " & vbCrLf & vbCrLf & _
@@ -161,14 +161,14 @@ Partial Public Class frmReplacePermissionsWizard
         HelpToolTip.RemoveAll()
     End Sub
 
-    Private Sub ShowUserProfileTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles UserProfileHelp.Click
+    Private Sub ShowUserProfileTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles SaveButton.Click
         Call NtfsSecurityReports.ReportHelpers.ShowTipForUserProfile(StatusToolTip, ModeComboBox, ModeComboBox)
     End Sub
 
     ''' <summary>
     ''' Displays tooltip for share permission page -> Copy replace account permission to another account
     ''' </summary>
-    Private Sub ShowCopySharePermissionsTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles CopySharePermissionsHelp.Click
+    Private Sub ShowCopySharePermissionsTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitWizardButton.Click
 
         ShowToolTip("This option will be useful when you want to retain and grant the same permissions" & vbCrLf & "of a replace account in the specified shared folder(s)/file(s) to the replacement account(s).", ReplaceSelectedRadioButton, "Copy the current share/folder permissions of replace account to the replacement account(s)", ToolTipIcon.Info)
 
@@ -177,7 +177,7 @@ Partial Public Class frmReplacePermissionsWizard
     ''' <summary>
     ''' Displays tooltip for share permission page -> Grant permissions to new account
     ''' </summary>
-    Private Sub ShowGrantPermissionsTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles GrantPermissionsHelp.Click
+    Private Sub ShowGrantPermissionsTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles ApplyPermissionsButton.Click
 
         ShowToolTip("This option will discard the existing permissions of replace account and assign the selected set of permissions" & vbCrLf & "to the selected replacement account(s) in the specified shared folder(s)/file(s).", ReplaceAllRadioButton, "Grant a new set of permissions to the replacement account(s)", ToolTipIcon.Info)
 
@@ -186,7 +186,7 @@ Partial Public Class frmReplacePermissionsWizard
     ''' <summary>
     ''' Displays tooltip for the replace permissions account textbox
     ''' </summary>
-    Private Sub ShowReplaceAccountTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles ReplaceAccountHelp.Click
+    Private Sub ShowReplaceAccountTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles ResetButton.Click
         ShowToolTip("Enter user or group account name for which you" & vbCrLf & _
                     "would like to replace permissions in the files/folders. " & vbCrLf & vbCrLf & _
                     "Example. " & vbCrLf & "For Builtin account, BUILTIN\Administrators" & vbCrLf & _
@@ -198,7 +198,7 @@ Partial Public Class frmReplacePermissionsWizard
     ''' <summary>
     ''' Displays tooltip for replace permissions -> Member of Usercombo
     ''' </summary>
-    Private Sub ShowTargetProfileTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles TargetProfileHelp.Click
+    Private Sub ShowTargetProfileTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles OptionsButton.Click
 
         Call NtfsSecurityReports.ReportHelpers.ShowTipForUserProfile(StatusToolTip, SourceComboBox, SourceComboBox)
 
@@ -207,7 +207,7 @@ Partial Public Class frmReplacePermissionsWizard
     ''' <summary>
     ''' Displays tooltip for txtFolder path
     ''' </summary>
-    Private Sub ShowAddSharePathTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddSharePathHelp.Click
+    Private Sub ShowAddSharePathTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles ValidateButton.Click
         ShowPlainToolTip("Add shared folder/file UNC path to the list for which you" & vbCrLf & _
                        "would like to replace permissions. The share UNC path " & vbCrLf & _
                      " should be in the format '\\ComputerName\SharedFolder'" & vbCrLf & vbCrLf & _
@@ -218,7 +218,7 @@ Partial Public Class frmReplacePermissionsWizard
     ''' <summary>
     ''' Displays tooltip for cmdImportFolderUNCPathFromFile button
     ''' </summary>
-    Private Sub ShowImportSharePathsTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles ImportSharePathsHelp.Click
+    Private Sub ShowImportSharePathsTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles PreviewButton.Click
         ShowPlainToolTip("The file should contain the UNC sharepath" & vbCrLf & _
                       "in the format '\\ComputerName\SharedFolder' with each entry in a separate line." & vbCrLf & vbCrLf & _
                       "Example. " & vbCrLf & "\\fs02.example\sample folder" & vbCrLf & "\\fs01.example\test folder" & vbCrLf, cmdImportFolderUNCPathFromFile, "Import UNC sharepaths list", ToolTipIcon.Info)
@@ -228,7 +228,7 @@ Partial Public Class frmReplacePermissionsWizard
     ''' <summary>
     ''' Displays tooltip for exporting current permissions
     ''' </summary>
-    Private Sub ShowExportPermissionsTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExportPermissionsHelp.Click
+    Private Sub ShowExportPermissionsTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles AdvancedButton.Click
         ShowPlainToolTip("This command will show and export the current permissions of the selected" & vbCrLf & _
                     "account(s) in the selected shared folder(s)/file(s).", HelpButton, "Export Current Permissions", ToolTipIcon.Info)
 
@@ -391,8 +391,8 @@ Partial Public Class frmReplacePermissionsWizard
         ' restore the cleared checks or the Allow/Deny choice.
         If ReplaceSelectedRadioButton.Checked Then
             Call UncheckAllNodes()
-            PermissionsPanel.Enabled = False
-            ApplyOptionsPanel.Enabled = False
+            GroupBox1.Enabled = False
+            GroupBox2.Enabled = False
             PrincipalLabel.Enabled = False
             PrincipalComboBox.Enabled = False
             InheritCheckBox.Enabled = False
@@ -405,8 +405,8 @@ Partial Public Class frmReplacePermissionsWizard
     Private Sub OnGrantPermissionsChecked(sender As Object, e As EventArgs) Handles ReplaceAllRadioButton.CheckedChanged
         If ReplaceAllRadioButton.Checked Then
 
-            PermissionsPanel.Enabled = True
-            ApplyOptionsPanel.Enabled = True
+            GroupBox1.Enabled = True
+            GroupBox2.Enabled = True
             PrincipalLabel.Enabled = True
             PrincipalComboBox.Enabled = True
             InheritCheckBox.Enabled = True

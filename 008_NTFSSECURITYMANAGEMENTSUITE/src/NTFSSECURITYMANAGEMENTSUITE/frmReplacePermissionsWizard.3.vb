@@ -270,7 +270,7 @@ Partial Public Class frmReplacePermissionsWizard
         ' The shared data handler's resource and tab are set before the enumerator receives it.
         GObj_DataHandler.GStr_Resource = "Reports"
         GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
-        Dim obj As NTFSManagerAnalyser.Enumerator = New NTFSManagerAnalyser.Enumerator()
+        Dim obj As NTFSChangeAuditorAnalyser.Enumerator = New NTFSChangeAuditorAnalyser.Enumerator()
         obj.GObj_DataHandler = GObj_DataHandler
         ' A null ComputerList collects nothing. An empty one still runs the database check and the
         ' collection with no credentials.
@@ -354,16 +354,9 @@ Partial Public Class frmReplacePermissionsWizard
                     TargetGrid = sDataGridView
                     TargetFolder = SharedFolderList
                     ' Me.Invoke runs the row setup on the form's thread and blocks until it
-                    ' finishes, so the caller sees the row in place on return.
-                    Me.Invoke(New System.Windows.Forms.MethodInvoker(
-                        Sub()
-                            i = TargetGrid.Rows.Add()
-                            TargetGrid.Rows(i).Cells(0).Value() = TargetFolder
-                            TargetGrid.Rows(i).Cells(1).Value = "Remove"
-                            TargetGrid.Rows(i).Cells(1).Style.ForeColor = System.Drawing.Color.Blue
-                            TargetGrid.Rows(i).Cells(1).Style.Font = New System.Drawing.Font("Arial", 8, FontStyle.Underline)
-                            TargetGrid.Rows(i).Tag = PathType
-                        End Sub))
+                    ' finishes, so the caller sees the row in place on return (VB forbids a lambda
+                    ' in a method with On Error Resume Next).
+                    Me.Invoke(New Action(Of DataGridView, String, String)(AddressOf AddFolderRowWithTag), TargetGrid, TargetFolder, PathType)
                 Else
                     i = sDataGridView.Rows.Add()
                     sDataGridView.Rows(i).Cells(0).Value() = SharedFolderList
@@ -391,15 +384,7 @@ Partial Public Class frmReplacePermissionsWizard
                     If sDataGridView.InvokeRequired Then
                         TargetGrid = sDataGridView
                         TargetFolder = SharedFolderList
-                        Me.Invoke(New System.Windows.Forms.MethodInvoker(
-                            Sub()
-                                i = TargetGrid.Rows.Add()
-                                TargetGrid.Rows(i).Cells(0).Value() = TargetFolder
-                                TargetGrid.Rows(i).Cells(1).Value = "Remove"
-                                TargetGrid.Rows(i).Cells(1).Style.ForeColor = System.Drawing.Color.Blue
-                                TargetGrid.Rows(i).Cells(1).Style.Font = New System.Drawing.Font("Arial", 8, FontStyle.Underline)
-                                TargetGrid.Rows(i).Tag = PathType
-                            End Sub))
+                        Me.Invoke(New Action(Of DataGridView, String, String)(AddressOf AddFolderRowWithTag), TargetGrid, TargetFolder, PathType)
                     Else
                         i = sDataGridView.Rows.Add()
                         sDataGridView.Rows(i).Cells(0).Value() = SharedFolderList
@@ -438,7 +423,7 @@ Partial Public Class frmReplacePermissionsWizard
             End If
         End If
     End Sub
-    Private Sub CancelButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
+    Private Sub CancelButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NextButton.Click
         _permissionManagerInfo.IsDialogCancelled = True
         Me.Close()
     End Sub
@@ -574,7 +559,7 @@ Partial Public Class frmReplacePermissionsWizard
 
         GObj_DataHandler.GStr_Resource = "Reports"
         GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
-        Dim obj As NTFSManagerAnalyser.Enumerator = New NTFSManagerAnalyser.Enumerator()
+        Dim obj As NTFSChangeAuditorAnalyser.Enumerator = New NTFSChangeAuditorAnalyser.Enumerator()
         obj.GObj_DataHandler = GObj_DataHandler
 
         ' arr is sized to the host count. A host written as "DOM\host" is stored as "host".
@@ -627,5 +612,14 @@ Partial Public Class frmReplacePermissionsWizard
     End Sub
 
 #End Region
+    ''' <summary>Adds a folder row (path, blue "Remove" link, path type as tag); run through Invoke from other threads.</summary>
+    Private Sub AddFolderRowWithTag(ByVal objGrid As DataGridView, ByVal strFolder As String, ByVal strPathType As String)
+        Dim intRow As Integer = objGrid.Rows.Add()
+        objGrid.Rows(intRow).Cells(0).Value() = strFolder
+        objGrid.Rows(intRow).Cells(1).Value = "Remove"
+        objGrid.Rows(intRow).Cells(1).Style.ForeColor = System.Drawing.Color.Blue
+        objGrid.Rows(intRow).Cells(1).Style.Font = New System.Drawing.Font("Arial", 8, FontStyle.Underline)
+        objGrid.Rows(intRow).Tag = strPathType
+    End Sub
 End Class
 End Namespace

@@ -59,14 +59,14 @@ Partial Public Class frmReplacePermissionsWizard
             End If
             CloseOLEDBConnection(oleConn)
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            If OpenSQLConnection(sqlConn, "") Then
+            If ReportHelpers.OpenSQLConnection(sqlConn, "") Then
                 sqlAdapter = New SqlDataAdapter(dcQuery, sqlConn)
                 resultSet = New DataSet
                 sqlAdapter.Fill(resultSet, "ResultTable")
                 objgrdview.DataSource = resultSet.Tables("ResultTable")
                 sqlAdapter = Nothing
             End If
-            CloseSQLConnection(sqlConn, False)
+            ReportHelpers.CloseSQLConnection(sqlConn, False)
         End If
     End Sub
 
@@ -115,7 +115,7 @@ Partial Public Class frmReplacePermissionsWizard
             End If
             CloseOLEDBConnection(oleConn)
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            If OpenSQLConnection(sqlConn, "") Then
+            If ReportHelpers.OpenSQLConnection(sqlConn, "") Then
 
                 sqlAccountsAdapter = New SqlDataAdapter(strAlAct, sqlConn)
                 sqlQueryAdapter = New SqlDataAdapter(dcQuery, sqlConn)
@@ -128,7 +128,7 @@ Partial Public Class frmReplacePermissionsWizard
                 objgrdview.DataSource = resultSet.Tables("ResultTable")
                 sqlAccountsAdapter = Nothing
             End If
-            CloseSQLConnection(sqlConn, False)
+            ReportHelpers.CloseSQLConnection(sqlConn, False)
         End If
     End Sub
     Private Sub LoadSelectionSummary()
@@ -243,7 +243,7 @@ Partial Public Class frmReplacePermissionsWizard
         Try
             If ADConnectionManager.BackEndDatabase = 0 Then
                 myConnection = CreateObject("ADODB.Connection")
-                retVal = OpenConnection(myConnection, GObj_DataHandler.DbName("Permission Manager"))
+                retVal = ReportHelpers.OpenConnection(myConnection, GObj_DataHandler.DbName("Permission Manager"))
                 If retVal Then
                     myRst = CreateObject("ADODB.Recordset")
                     myRst = myConnection.Execute("Select count(*) as FldCount from [tblReplaceSearchReports] where [TaskName]=" & Quotes(myTaskName))
@@ -256,17 +256,17 @@ Partial Public Class frmReplacePermissionsWizard
                     End If
                 End If
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    CloseRecordset(myRst, True)
+                    ReportHelpers.CloseRecordset(myRst, True)
                 Else
-                    CloseRecordsetEx(myRst)
+                    ReportHelpers.CloseRecordsetEx(myRst)
                 End If
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    CloseConnection(myConnection)
+                    ReportHelpers.CloseConnection(myConnection)
                 Else
-                    CloseDBConnectionEx(myConnection)
+                    ReportHelpers.CloseDBConnectionEx(myConnection)
                 End If
             Else
-                retVal = OpenDBConnectionEx(myConnection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                retVal = ReportHelpers.OpenDBConnectionEx(myConnection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
                 strTabName = GObj_DataHandler.GetTableResName("Permission Manager")
                 If retVal Then
                     myRst = CreateObject("ADODB.Recordset")
@@ -280,14 +280,14 @@ Partial Public Class frmReplacePermissionsWizard
                     End If
                 End If
                 If ADConnectionManager.BackEndDatabase = 1 Then
-                    CloseRecordset(myRst, True)
+                    ReportHelpers.CloseRecordset(myRst, True)
                 Else
-                    CloseRecordsetEx(myRst)
+                    ReportHelpers.CloseRecordsetEx(myRst)
                 End If
                 If ADConnectionManager.BackEndDatabase = 1 Then
-                    CloseConnection(myConnection)
+                    ReportHelpers.CloseConnection(myConnection)
                 Else
-                    CloseDBConnectionEx(myConnection)
+                    ReportHelpers.CloseDBConnectionEx(myConnection)
                 End If
             End If
         Catch ex As Exception

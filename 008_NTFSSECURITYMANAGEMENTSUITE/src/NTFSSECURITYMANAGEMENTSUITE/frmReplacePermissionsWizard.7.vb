@@ -62,9 +62,9 @@ Partial Public Class frmReplacePermissionsWizard
         If n.FirstNode.ImageKey = "torch" Then
             ' DoEvents lets the status text paint before it is cleared on the next line, so the
             ' message only flashes while the node is handled.
-            MainForm.msg.Text = "Searching servers in '" & n.Text & "' domain..."
+            My.Forms.MainForm.msg.Text = "Searching servers in '" & n.Text & "' domain..."
             Application.DoEvents()
-            MainForm.msg.Text = ""
+            My.Forms.MainForm.msg.Text = ""
         End If
 
     End Sub
@@ -138,9 +138,9 @@ Partial Public Class frmReplacePermissionsWizard
 
         'find the torch node
         If n.FirstNode.ImageKey = "torch" Then
-            MainForm.msg.Text = "Searching servers in '" & n.Text & "' domain..."
+            My.Forms.MainForm.msg.Text = "Searching servers in '" & n.Text & "' domain..."
             Application.DoEvents()
-            MainForm.msg.Text = ""
+            My.Forms.MainForm.msg.Text = ""
 
         End If
 
@@ -253,17 +253,17 @@ Partial Public Class frmReplacePermissionsWizard
         RS = Nothing
         ' Only the SQLServer and SingleSQLServer backends build a query. With any other backend,
         ' strSQL stays empty, neither branch below runs, and nothing is loaded.
-        If ADConnectionManager.BackEndDatabase = mVariables.BackEndType.SQLServer Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' Server names are stored with a UNC prefix, so "FS01" is matched as "\\FS01".
             strSQL = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where " & "[ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
-        ElseIf ADConnectionManager.BackEndDatabase = mVariables.BackEndType.SingleSQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             ' The single-server layout uses a three-part name, database.dbo.table, to reach the
             ' enumeration tables.
             strSQL = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblDCAllAccounts]" & " where " & "[ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
         End If
 
-        If ADConnectionManager.BackEndDatabase = mVariables.BackEndType.SQLServer Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             Conn = CreateObject("ADODB.Connection")
             RS = CreateObject("ADODB.Recordset")
@@ -282,7 +282,7 @@ Partial Public Class frmReplacePermissionsWizard
             ' branch it is closed only after a successful open.
             ReportHelpers.CloseConnection(Conn)
 
-        ElseIf ADConnectionManager.BackEndDatabase = mVariables.BackEndType.SingleSQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.OpenDBConnectionEx(Conn, strDBName) = True Then
                 If mGlob.OpenRecordsetEx(Conn, RS, strSQL) Then
                     Do While Not RS.eof
@@ -324,14 +324,14 @@ Partial Public Class frmReplacePermissionsWizard
         Dim RS As Object
         Conn = Nothing
         RS = Nothing
-        If ADConnectionManager.BackEndDatabase = mVariables.BackEndType.SQLServer Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strSQL = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] " & "where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
-        ElseIf ADConnectionManager.BackEndDatabase = mVariables.BackEndType.SingleSQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strSQL = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts]" & " where " & "[ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
         End If
 
 
-        If ADConnectionManager.BackEndDatabase = mVariables.BackEndType.SQLServer Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
 
             Conn = CreateObject("ADODB.Connection")
@@ -348,7 +348,7 @@ Partial Public Class frmReplacePermissionsWizard
                 End If
             End If
             ReportHelpers.CloseConnection(Conn)
-        ElseIf ADConnectionManager.BackEndDatabase = mVariables.BackEndType.SingleSQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.OpenDBConnectionEx(Conn, strDBName) = True Then
                 If mGlob.OpenRecordsetEx(Conn, RS, strSQL) Then
                     Do While Not RS.eof
@@ -387,11 +387,11 @@ Partial Public Class frmReplacePermissionsWizard
                     ' name follows the backend in the same way the loading routines build their
                     ' queries.
                     For Each key As String In SelectedDC.Keys
-                        AddDCAllAccountsListToListView(key, IIf(ADConnectionManager.BackEndDatabase = mVariables.BackEndType.SQLServer, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                        AddDCAllAccountsListToListView(key, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
                     Next
 
                     For Each key As String In SelectedWk.Keys
-                        AddAllWksAccountsListToListView(key, IIf(ADConnectionManager.BackEndDatabase = mVariables.BackEndType.SQLServer, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                        AddAllWksAccountsListToListView(key, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
                     Next
 
                 Case "AddProfileShares"

@@ -7,7 +7,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
 Partial Public Class frmReplacePermissionsWizard
     Inherits System.Windows.Forms.Form
 
-    Private Sub cmdCmputerSharedFolder_Click(sender As Object, e As EventArgs) Handles cmdCmputerSharedFolder.Click
+    Private Sub cmdCmputerSharedFolder_Click(sender As Object, e As EventArgs)
         ' A failing statement is skipped and the handler carries on, so one failed step does not
         ' stop the later ones.
         On Error Resume Next
@@ -19,12 +19,12 @@ Partial Public Class frmReplacePermissionsWizard
         _searchInfo.EnableApplyToOption = False
         _searchInfo.OperationMode = True
         _searchInfo.ReportName = _permissionManagerInfo.ReportKey
-        _searchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PermissionManager_ReplacePermWiz_Share
+        _searchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
         ' These report keys enumerate shares; all other keys enumerate folders.
         If _permissionManagerInfo.ReportKey = "Report213" Or _permissionManagerInfo.ReportKey = "Report222" Or _permissionManagerInfo.ReportKey = "Report211" Or _permissionManagerInfo.ReportKey = "Report213" Or _permissionManagerInfo.ReportKey = "Report214" Then
-            _searchInfo.EnumObjectType = SearchInfo.EnumActionPickListEnum.PermissionManager_ReplacePermWiz_Share
+            _searchInfo.EnumObjectType = 1
         Else
-            _searchInfo.EnumObjectType = SearchInfo.EnumActionPickListEnum.PermissionManager_ReplacePermWiz_Folder
+            _searchInfo.EnumObjectType = 2
         End If
         frmEnterpriseWithShares.gobjReportInfo = _searchInfo
         fileSet = frmEnterpriseWithShares.ShowDialog()
@@ -41,7 +41,7 @@ Partial Public Class frmReplacePermissionsWizard
         End If
         ' Tab 0 takes the enterprise tree and any other tab the local tree. IIf evaluates both
         ' arguments, so both trees are read.
-        CollectSelectedShares(IIf(frmEnterpriseWithShares.lvwEntTabCntrl.SelectedIndex = 0, frmEnterpriseWithShares.tvwEnterprise, frmEnterpriseWithShares.tvwMyLocal), False, ishomecolcount)
+        CollectSelectedShares(IIf(frmEnterpriseWithShares.MainTabs.SelectedIndex = 0, frmEnterpriseWithShares.tvwEnterprise, frmEnterpriseWithShares.ReportTreeView), False, ishomecolcount)
         ' The selection must be read from the form before it is released here.
         frmEnterpriseWithShares = Nothing
         If Not IsInputFromProgram Then
@@ -80,7 +80,7 @@ Partial Public Class frmReplacePermissionsWizard
             _searchInfo.TempReportName = TempReportName
         End If
         _searchInfo.EnumObjectType = "Reports-Enumeration-Shares"
-        _searchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PermissionManager_ReplacePermWiz_Share
+        _searchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
         Dim objShareWindow As New frmShareFolderSelection()
         objShareWindow.OBJReportInfo = _searchInfo
         fileSet = objShareWindow.ShowDialog
@@ -111,12 +111,12 @@ Partial Public Class frmReplacePermissionsWizard
 
     Private Sub cmdImportFolderUNCPathFromFile_Click(sender As Object, e As EventArgs) Handles cmdImportFolderUNCPathFromFile.Click
         On Error GoTo ExceptionHandler
-        With MainForm.dlgOpenFile
+        With My.Forms.MainForm.dlgOpenFile
             ' Cleared so the dialog does not open with the previous file name.
             .FileName = ""
             .Filter = "Text And CSV Documents (*.txt,*.csv)| *.txt;*.csv"
             If .ShowDialog = Windows.Forms.DialogResult.OK Then
-                _importFilePath = MainForm.dlgOpenFile.FileName
+                _importFilePath = My.Forms.MainForm.dlgOpenFile.FileName
                 ' An empty file name starts no import.
                 If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(_importFilePath) Then
                     mobjProcessingDialog = New ProgressDialogController
@@ -457,7 +457,7 @@ ExceptionHandler:
         End If
 
     End Sub
-    Private Sub cmdRemoveAccounts_Click(sender As Object, e As EventArgs) Handles cmdRemoveAccounts.Click
+    Private Sub cmdRemoveAccounts_Click(sender As Object, e As EventArgs) Handles ClearFolderButton.Click
         Dim iIdx As Integer
         iIdx = 0
         Try

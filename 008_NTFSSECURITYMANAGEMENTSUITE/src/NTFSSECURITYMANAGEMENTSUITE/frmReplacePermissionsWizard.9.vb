@@ -65,8 +65,8 @@ Partial Public Class frmReplacePermissionsWizard
                         ' local-computer key each triggers its own save of both lists, with no
                         ' server names.
                         For Each intSelectedEnumMode As Integer In SelectedUserEnumMode.Keys
-                            If intSelectedEnumMode = EnumerationMode.NamesEntered Or intSelectedEnumMode = EnumerationMode.FromLocalComputer Then
-                                If intSelectedEnumMode = EnumerationMode.FromLocalComputer Then
+                            If intSelectedEnumMode = UserEnumMode.UserGroupProfile Or intSelectedEnumMode = UserEnumMode.ComputerProfile Then
+                                If intSelectedEnumMode = UserEnumMode.ComputerProfile Then
                                     Dim strProfileName As String = String.Empty
                                     SelectedUserEnumMode.TryGetValue(intSelectedEnumMode, strProfileName)
 
@@ -85,12 +85,12 @@ Partial Public Class frmReplacePermissionsWizard
                                     Dim sArrDomainList As Object = Nothing
                                     Dim objDomainInfo As Object = Nothing
                                     Dim objComputerInfo As Object = Nothing
-                                    If ReportHelpers.GetDomainListForScanProfile(strProfileName, sArrDomainList, objDomainInfo) Then
+                                    If ComputerBrowser.AppHelpers.GetDomainListForScanProfile(strProfileName, sArrDomainList, objDomainInfo, mGlob.CurrentPath(), mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")) Then
                                         If IsNothing(sArrDomainList) = False Then
                                             ' UBound is inclusive, so this visits every element of
                                             ' the zero-based array returned for the profile.
                                             For iCount As Integer = 0 To UBound(sArrDomainList)
-                                                If ReportHelpers.GetComputerListForScanProfile(strProfileName, sArrDomainList(iCount), sArrComputerList, objComputerInfo) Then
+                                                If ComputerBrowser.AppHelpers.GetComputerListForScanProfile(strProfileName, sArrDomainList(iCount), sArrComputerList, objComputerInfo, mGlob.CurrentPath(), mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")) Then
                                                     If IsNothing(sArrComputerList) = False Then
                                                         For iTemp As Integer = 0 To UBound(sArrComputerList)
                                                             ' Each entry is "D" + domain + "\" + computer, for
@@ -112,7 +112,7 @@ Partial Public Class frmReplacePermissionsWizard
                                         AddHostsForPermissionsReportsInDBInteractiveScanProfile("Reports-Enumeration-UserGroups", oParseUserGroups, strSearchName, 1, strProfileName)
                                     End If
                                 End If
-                                If intSelectedEnumMode = EnumerationMode.NamesEntered Then
+                                If intSelectedEnumMode = UserEnumMode.UserGroupProfile Then
                                     Dim strUserGroupNames As String = String.Empty
                                     SelectedUserEnumMode.TryGetValue(intSelectedEnumMode, strUserGroupNames)
                                     AddAccountProfileToDBUserEnumeration(strSearchName, "Reports-Enumeration-UserGroups", strUserGroupNames)
@@ -128,7 +128,7 @@ Partial Public Class frmReplacePermissionsWizard
                                     SaveAccountsListForScanProfileSQLReplace(AccountsGrid, strSearchName, REPORT_ID, mGlob.NTFS_AUDITOR & "-" & My.Computer.Name)
                                 End If
                             Else
-                                If intSelectedEnumMode = EnumerationMode.ServersEntered Then
+                                If intSelectedEnumMode = UserEnumMode.Server Then
                                     Dim strServerNames As String = String.Empty
                                     SelectedUserEnumMode.TryGetValue(intSelectedEnumMode, strServerNames)
 
@@ -189,14 +189,14 @@ Partial Public Class frmReplacePermissionsWizard
                     For Each strDomainName As String In SelectedDC.Keys
                         Dim strDCProfileName As String = String.Empty
                         SelectedDC.TryGetValue(strDomainName, strDCProfileName)
-                        ReportHelpers.SaveSelectedServerForAccountEnumerationforReplace(strSearchName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"), strDomainName, strDCProfileName, DCOption, "", "")
+                        ReportHelpers.SaveSelectedServerForAccountEnumeration(strSearchName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"), strDomainName, strDCProfileName, DCOption, "", "")
                     Next
 
                     ' Workstation rows leave the domain and DC profile fields empty and pass the
                     ' computer name instead.
                     For Each strComputer As String In SelectedWk.Keys
                         Dim strWKProfileName As String = String.Empty
-                        ReportHelpers.SaveSelectedServerForAccountEnumerationforReplace(strSearchName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"), "", "", DCOption, strComputer, strWKProfileName)
+                        ReportHelpers.SaveSelectedServerForAccountEnumeration(strSearchName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"), "", "", DCOption, strComputer, strWKProfileName)
                     Next
 
                     ' The server and host settings are taken from the task named in
