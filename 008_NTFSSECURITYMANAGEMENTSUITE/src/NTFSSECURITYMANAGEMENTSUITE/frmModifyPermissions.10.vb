@@ -123,7 +123,7 @@ ErrHand:
     ''' share path, then logs, reports and reloads the grids. Evaluation copies stop here once the
     ''' session limit is reached.
     ''' </summary>
-    Private Sub OnRemoveAccountClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRemoveAccount.Click
+    Private Sub OnRemoveAccountClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SixthActionButton.Click
         Dim PartialpermManagerinfoobj As New NTFSSecurityManagementSuiteCommon.PermissionManagerinfo
         Dim Fpath As String = String.Empty
         Dim AccountName As String = String.Empty
@@ -133,10 +133,10 @@ ErrHand:
             ' The backend is switched to XDB for this task and is set back only if it was SQL
             ' before. The Finally block restores it on every path, including Exit Sub and
             ' exceptions.
-            If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.AppUsingDatabase.SQL Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnNetBiosEnabled = True
             End If
-            ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.AppUsingDatabase.XDB
+            ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
             ' The first share entry gives the folder path. An empty share list throws here, and
             ' the click only logs the error.
             Fpath = mGlob.shareEnum.Shares(0).sharepath
@@ -244,13 +244,13 @@ ErrHand:
 
 Fin:
             If blnNetBiosEnabled = True Then
-                ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.AppUsingDatabase.SQL
+                ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "btnRemoveAccount_Click", MODULE_NAME)
         Finally
             If blnNetBiosEnabled = True Then
-                ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.AppUsingDatabase.SQL
+                ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
             End If
         End Try
     End Sub
@@ -343,11 +343,11 @@ Fin:
         Return SelectedAccount
     End Function
 
-    Private Sub OnInheritanceCheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnclose.Click
+    Private Sub OnInheritanceCheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FourthActionButton.Click
         UpdateButtonClick(sender, e)
     End Sub
 
-    Private Sub ClearPreviewRows(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnclearPreview.Click
+    Private Sub ClearPreviewRows(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ThirdActionButton.Click
         PermissionsGrid.Rows.Clear()
     End Sub
 

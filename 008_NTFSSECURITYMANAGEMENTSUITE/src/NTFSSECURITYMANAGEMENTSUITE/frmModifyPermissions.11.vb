@@ -217,11 +217,11 @@ Partial Public Class frmModifyPermissions
         End If
         Return _basicPermissions
     End Function
-    Private Sub AddDomain(sender As Object, e As EventArgs) Handles cmdAddDomain.Click
+    Private Sub AddDomain(sender As Object, e As EventArgs) Handles FifthActionButton.Click
         Try
             ' Domain computers can be added only when computers are enumerated through Active
             ' Directory Services. Every other mode just shows a message.
-            If ADConnectionManager.EnumerationMode = ADConnectionManager.ComputerEnumerationMode.ADS Then
+            If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
                 Dim strserver As String = ""
                 Dim blnUseLocalCache As Boolean = False
                 ADConnectionManager.GetBindingOptions(strserver, blnUseLocalCache, Nothing, True)
@@ -282,7 +282,7 @@ Partial Public Class frmModifyPermissions
             ' The back end is switched to the Access database for the whole grant operation. The
             ' flag remembers whether it was SQLite, so the Finally block can restore it even when
             ' an exception leaves the Try early.
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.SqliteDb Then gvssBackEndDatabase = True
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then gvssBackEndDatabase = True
             ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
             BRSelectionInfoObject = New PermissionManagerinfo()
             ' The selected path is captured before the wizard runs, because it is used afterwards
@@ -380,12 +380,12 @@ loc_EvalBypass:
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "btnGrantcall_Click")
         Finally
-            If gvssBackEndDatabase = True Then ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.SqliteDb
+            If gvssBackEndDatabase = True Then ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
         End Try
     End Sub
 
 
-    Private Sub RefreshDomainClick(sender As Object, e As EventArgs) Handles btnRefreshDomain.Click
+    Private Sub RefreshDomainClick(sender As Object, e As EventArgs) Handles EighthActionButton.Click
         Try
             ' Same reset as the popup refresh, without switching the back-end database.
             Me.FolderTree.Nodes.Clear()
@@ -407,15 +407,15 @@ loc_EvalBypass:
         End Try
     End Sub
 
-    Private Sub AddComputersDomain(sender As Object, e As EventArgs) Handles btnModifyDomain.Click
+    Private Sub AddComputersDomain(sender As Object, e As EventArgs) Handles ToolbarButtonTwo.Click
         Dim gvssBackEndDatabase As Boolean
         Try
             ' Same back-end swap as in the grant handler. SQLite is restored in Finally only if it
             ' was the setting on entry.
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.SqliteDb Then gvssBackEndDatabase = True
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then gvssBackEndDatabase = True
             ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
 
-            If ADConnectionManager.EnumerationMode = ADConnectionManager.ComputerEnumerationMode.ADS Then
+            If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
                 Dim strserver As String = ""
                 Dim blnUseLocalCache As Boolean = False
                 ADConnectionManager.GetBindingOptions(strserver, blnUseLocalCache, Nothing, True)
@@ -439,16 +439,16 @@ loc_EvalBypass:
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "cmdAddDomain_Click")
         Finally
-            If gvssBackEndDatabase = True Then ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.SqliteDb
+            If gvssBackEndDatabase = True Then ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
         End Try
     End Sub
 
-    Private Sub RefreshDomainGuarded(sender As Object, e As EventArgs) Handles btnRefreshAll.Click
+    Private Sub RefreshDomainGuarded(sender As Object, e As EventArgs) Handles ToolbarButtonThree.Click
         Dim gvssBackEndDatabase As Boolean
         Try
             ' This refresh does the same reset as the others, but runs it against the Access back
             ' end and restores SQLite afterwards if it was set on entry.
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.SqliteDb Then gvssBackEndDatabase = True
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then gvssBackEndDatabase = True
             ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
             ' The tree is cleared and the selection-based controls are disabled before
             ' LoadAccounts and ResetView rebuild the view.
@@ -469,7 +469,7 @@ loc_EvalBypass:
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "btnRefreshDomain_Click")
         Finally
-            If gvssBackEndDatabase = True Then ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.SqliteDb
+            If gvssBackEndDatabase = True Then ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
         End Try
     End Sub
 

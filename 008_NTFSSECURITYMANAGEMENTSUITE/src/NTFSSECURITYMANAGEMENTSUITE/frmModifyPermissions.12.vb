@@ -10,24 +10,17 @@ Partial Public Class frmModifyPermissions
 
 #Region " Variable Declaration "
 
-    Private Property statusupdater As ProcessStatusUpdater
-    Public Property IsErrorFreeStatus As Boolean
-    Public Property ErrorDescription As List(Of String)
 #End Region
 
 #Region " Properties "
 
-    Public Property BRSelectionInfoObject() As PermissionManagerinfo
 
-    Public Property SelectedAccount() As Dictionary(Of Integer, String)
-    Public Property lstindex() As List(Of Integer)
-    Public Property SelectedAccountlist() As List(Of String)
 
 #End Region
 
 #Region " Events "
 
-    Private Sub RemoveSelectedAccount(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnRemoveAccount.Click
+    Private Sub RemoveSelectedAccount(ByVal sender As Object, ByVal e As System.EventArgs) Handles TenthActionButton.Click
         Dim BRSelectionInfoObject As New PermissionManagerinfo
         Dim currentUser As String = String.Empty
         Dim strDsResultPath As String = String.Empty
@@ -37,10 +30,10 @@ Partial Public Class frmModifyPermissions
             ' The backend is set to Undefined while the task runs and is set back only if it was
             ' Sqlite on entry. The Finally block repeats this, so Exit Sub and exceptions also
             ' leave it as it was found.
-            If (ADConnectionManager.BackEndDatabase = Pelvera.NTFSAnalyser.Common.BackEndDatabase.Sqlite) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                 blnIsConnected = True
             End If
-            ADConnectionManager.BackEndDatabase = Pelvera.NTFSAnalyser.Common.BackEndDatabase.Undefined
+            ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
 
             lstindex.Clear()
             SelectedAccount.Clear()
@@ -150,13 +143,13 @@ NextStep:
             ' Restoring here and again in Finally is harmless, because both only assign the same
             ' value.
             If blnIsConnected Then
-                ADConnectionManager.BackEndDatabase = Pelvera.NTFSAnalyser.Common.BackEndDatabase.Sqlite
+                ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "btnRemoveAccount_Click", MODULE_NAME)
         Finally
             If blnIsConnected Then
-                ADConnectionManager.BackEndDatabase = Pelvera.NTFSAnalyser.Common.BackEndDatabase.Sqlite
+                ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
             End If
         End Try
     End Sub
@@ -300,11 +293,11 @@ NextStep:
         End Try
     End Sub
 
-    Private Sub OnAddBasicAccount(ByVal sender As Object, ByVal e As EventArgs) Handles mnuAddBasicAccount.Click
+    Private Sub OnAddBasicAccount(ByVal sender As Object, ByVal e As EventArgs)
         AddBasicAccount(sender, e)
     End Sub
 
-    Private Sub AddBasicAccount(ByVal sender As Object, ByVal e As EventArgs) Handles btnAddBasicAccount.Click
+    Private Sub AddBasicAccount(ByVal sender As Object, ByVal e As EventArgs) Handles EleventhActionButton.Click
         Dim BRSelectionInfoObject As PermissionManagerinfo = Nothing
         Dim usrselectionname As String = String.Empty
         Dim objAccountSelection As frmAccountSelection = Nothing
@@ -314,10 +307,10 @@ NextStep:
         Try
             ' Same backend handling as in RemoveSelectedAccount: Undefined while the task runs,
             ' Sqlite restored on every exit path if it was set on entry.
-            If (ADConnectionManager.BackEndDatabase = Pelvera.NTFSAnalyser.Common.BackEndDatabase.Sqlite) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                 blnIsConnected = True
             End If
-            ADConnectionManager.BackEndDatabase = Pelvera.NTFSAnalyser.Common.BackEndDatabase.Undefined
+            ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
             BRSelectionInfoObject = New PermissionManagerinfo
             BRSelectionInfoObject.ReportCategory = "Permission Manager"
             BRSelectionInfoObject.IspermissionReport = True
@@ -427,13 +420,13 @@ NextStep:
             objAccountSelection = Nothing
             BRSelectionInfoObject = Nothing
             If blnIsConnected Then
-                ADConnectionManager.BackEndDatabase = Pelvera.NTFSAnalyser.Common.BackEndDatabase.Sqlite
+                ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "btnAddBasicAccount_Click")
         Finally
             If blnIsConnected Then
-                ADConnectionManager.BackEndDatabase = Pelvera.NTFSAnalyser.Common.BackEndDatabase.Sqlite
+                ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
             End If
         End Try
 

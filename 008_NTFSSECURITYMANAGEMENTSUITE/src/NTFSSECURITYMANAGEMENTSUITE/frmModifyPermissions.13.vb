@@ -5,7 +5,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
 Partial Public Class frmModifyPermissions
     Inherits System.Windows.Forms.Form
 
-    Private Sub OnReplaceBasicAccountClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles upnxc.Click
+    Private Sub OnReplaceBasicAccountClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TwelfthActionButton.Click
         Dim BackupDatabase As Boolean
         Try
             If ADConnectionManager.BackEndDatabase = 1 Then
@@ -258,7 +258,7 @@ NextReplace:
         End Try
     End Sub
 
-    Private Sub OnReplaceAdvancedAccountClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles mqp.Click
+    Private Sub OnReplaceAdvancedAccountClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ThirteenthActionButton.Click
         Dim BackupDatabase As Boolean
         Try
             If ADConnectionManager.BackEndDatabase = 1 Then
@@ -560,7 +560,7 @@ NextReplace:
         End Try
 
     End Function
-    Private Sub ToggleActionPane(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mqv.Click
+    Private Sub ToggleActionPane(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShowActionFrameButton.Click
         Try
             If _isActionPaneVisible Then
                 _isActionPaneVisible = False

@@ -12,7 +12,7 @@ Partial Public Class frmModifyPermissions
         ' Index 1 is the enumeration tab; stored settings are reloaded each time it is selected.
         If FileServerTabs.SelectedIndex = 1 Then
             mGlob.GetEnumSettings()
-            If ADConnectionManager.EnumerationMode = EnumerationType.Network Then
+            If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                 ' Checking the radio raises CheckedChanged, which already reloads the tree. The
                 ' explicit call below covers the case where it was already checked and no event
                 ' fires.
@@ -40,7 +40,7 @@ Partial Public Class frmModifyPermissions
         Try
             SharesTreeView.Nodes.Clear()
             If NetBrowserOptionButton.Checked = True Then
-                ADConnectionManager.EnumerationMode = EnumerationType.Network
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
                 AdDomainControllersCheckBox.Enabled = False
                 AdServersCheckBox.Enabled = False
                 AdWorkstationsCheckBox.Enabled = False
@@ -53,7 +53,7 @@ Partial Public Class frmModifyPermissions
                 AdWorkstationsCheckBox.Checked = ADConnectionManager.IsADWorkstations
                 AdServersCheckBox.Checked = ADConnectionManager.IsADServers
                 AdDomainControllersCheckBox.Checked = ADConnectionManager.IsADDomainControllers
-                ADConnectionManager.EnumerationMode = EnumerationType.Domain
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration
             End If
             NtfsSecurityReports.ReportHelpers.FillTreeWithDomainsEXWithSeperator(SharesTreeView, False, False, "computers", False)
             ' An empty tree has no TopNode, and the resulting exception is only logged.
@@ -65,7 +65,7 @@ Partial Public Class frmModifyPermissions
 
 #End Region
 
-    Private Sub OnConnectClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ConnectButton.Click
+    Private Sub OnConnectClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddServerButton.Click
         Try
             If ValidateServerInput() = True Then
                 ' The process name must match the Case in OnProcessStarted, or nothing runs.
@@ -219,8 +219,8 @@ Partial Public Class frmModifyPermissions
                     If objDr("IsServer") = True Then
                         If Inputtreeview.InvokeRequired Then
                             ' Off the UI thread, each row is added through Invoke by
-                            ' mGlob.AddServerToTreeView instead of the inline code below.
-                            Inputtreeview.Invoke(New MethodInvoker(Sub() mGlob.AddServerToTreeView(objDr, Inputtreeview)))
+                            ' AddServerToTreeView instead of the inline code below.
+                            Inputtreeview.Invoke(New MethodInvoker(Sub() AddServerToTreeView(objDr, Inputtreeview)))
                         Else
                             ' Setting Name on the next line replaces the key given here, so later
                             ' key lookups on this node find the forest name rather than the
@@ -328,7 +328,7 @@ Partial Public Class frmModifyPermissions
         End Try
     End Sub
 
-    Private Sub OnSaveSelectedServersClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles SaveSelectedServersButton.Click
+    Private Sub OnSaveSelectedServersClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles DomainServerButton.Click
         Dim Upddict As New Dictionary(Of String, String)
         Dim DomainSid As String = ""
         Dim UserName As String = ""
@@ -352,9 +352,9 @@ Partial Public Class frmModifyPermissions
                 ' If neither option is checked, the previously stored enumeration mode is written
                 ' to the settings file.
                 If NetBrowserOptionButton.Checked = True Then
-                    ADConnectionManager.EnumerationMode = EnumerationType.Network
+                    ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
                 ElseIf AdOptionButton.Checked = True Then
-                    ADConnectionManager.EnumerationMode = EnumerationType.Domain
+                    ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration
                 End If
                 mGlob.CheckandCreateDatabaseSettings(IO.Path.Combine(mGlob.CurrentPath1("Settings", True), "SQLServerDetails.xml"), "MDB", False, "", "", ADConnectionManager.EnumerationMode, False, ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, "ShowAll", ADConnectionManager.IsADDomainControllers, ADConnectionManager.IsADServers, ADConnectionManager.IsADWorkstations, True)
                 NtfsSecurityReports.StartupModule.WriteExistingConnection(IO.Path.Combine(mGlob.CurrentPath1("Settings", True), "ConnectionDetails.xml"))
@@ -410,7 +410,7 @@ Partial Public Class frmModifyPermissions
         Next
     End Sub
 
-    Private Sub HideActionPane(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HideActionPaneLink.Click
+    Private Sub HideActionPane(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ClosePictureBox.Click
         _isActionPaneVisible = False
         fraActionPane.Visible = False
         ' The server panel takes the width freed by the hidden pane.
@@ -436,7 +436,7 @@ Partial Public Class frmModifyPermissions
             objEn.lblDomainName.Text = "       Domain Name: "
             ' Places the label at x 25, y 64.
             objEn.lblDomainName.Location = New Point(EvalRestrictionvalue, 64)
-            objEn.OperationMode = EnumerationType.Network
+            objEn.OperationMode = frmEnumeration.Mode.Create
             If objEn.ShowDialog = Windows.Forms.DialogResult.OK Then
                 With frmConfigurationSettings
                     ' After OK, the connection grid is reloaded and the domain tree refilled with
@@ -471,5 +471,15 @@ Partial Public Class frmModifyPermissions
         End Try
     End Sub
 
+    ''' <summary>Adds a configured server row under "Configured File Servers" (key = forest name, with a placeholder child for its shares); run through Invoke from other threads.</summary>
+    Private Sub AddServerToTreeView(ByVal objDr As DataRow, ByVal Inputtreeview As TreeView)
+        Dim prevnode As TreeNode = Inputtreeview.Nodes("Configured File Servers").Nodes.Add("D" & objDr("Forest Name").ToString() & "\" & objDr(0).ToString, objDr(0).ToString, "greencomputers", "greencomputers")
+        prevnode.Name = objDr("Forest Name").ToString()
+        prevnode.Tag = "Configured Server"
+        If Not prevnode.Nodes.ContainsKey("#SHARE#") Then
+            prevnode.Nodes.Add("#SHARE#", "Searching for shares").Tag = "#SHARE#"
+            prevnode.Nodes("#SHARE#").ImageKey = "#SHARE#"
+        End If
+    End Sub
 End Class
 End Namespace

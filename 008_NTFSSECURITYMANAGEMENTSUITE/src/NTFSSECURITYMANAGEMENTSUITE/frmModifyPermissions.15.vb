@@ -14,8 +14,6 @@ Partial Public Class frmModifyPermissions
 	''Date     :10.07.2005
 	''====================================================================================================================
 
-	Public Property ConnectInfo As ConnectionSelInfo
-
 	''' <summary>
 	''' Nodes are recognised by their Text and Tag, not by key. "Add new profile" opens the share
 	''' profile dialog when tagged "Share" and refreshes the scan profile tree when tagged "File
@@ -119,7 +117,6 @@ Partial Public Class frmModifyPermissions
 			End If
 		End Sub
 	End Structure
-	Public Property ShareProfObject As NTFSSuiteDomainScanner.ShareProfileInfo
 	''' <summary>
 	''' Puts a share profile object back into its starting state and creates one if the argument is
 	''' Nothing. Failures are logged, not raised.
@@ -237,7 +234,7 @@ Partial Public Class frmModifyPermissions
 		End Try
 	End Sub
 
-	Private Sub HandleRefreshClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRefreshActive.Click
+	Private Sub HandleRefreshClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RefreshButton.Click
 		Try
 			SharesTreeView.Nodes.Clear()
 			NtfsSecurityReports.ReportHelpers.FillTreeWithDomainsEXWithSeperator(SharesTreeView, False, False, "computers", False)

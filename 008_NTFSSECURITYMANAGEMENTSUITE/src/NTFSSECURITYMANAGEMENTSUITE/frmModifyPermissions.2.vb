@@ -39,7 +39,7 @@ Partial Public Class frmModifyPermissions
     ''' <summary>
     ''' To show the Searching properties window with progress
     ''' </summary>
-    Private WithEvents mobjProcessingDialog As NtfsSecurityReports.ProcessingDialog
+    Private WithEvents mobjProcessingDialog As NtfsSecurityReports.ProgressDialogController
 
     ''' <summary>
     ''' To show the update window with progress
@@ -322,7 +322,7 @@ ErrorHandler:
     ''' marks the expansion state as not complete.
     ''' </summary>
     Private Sub OnTreeNodeSelected(ByVal sender As Object, _
-        ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles mph.AfterCollapse
+        ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles FolderTree.AfterCollapse
         Dim node As TreeNode = e.Node
         _expandedFlag = True
         _expansionComplete = False

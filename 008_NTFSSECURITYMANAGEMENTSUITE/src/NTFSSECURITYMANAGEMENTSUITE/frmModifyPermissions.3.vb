@@ -13,13 +13,13 @@ Partial Public Class frmModifyPermissions
     Private Sub AfterExpandNode(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.TreeViewEventArgs) Handles FolderTree.AfterExpand
         Dim booBE As Boolean
         Try
-            If ADConnectionManager.BackEndDatabase = DATABASE_TYPE.SQLSERVER Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 booBE = True
             End If
             ' Every helper called below reads ADConnectionManager.BackEndDatabase, so the backend
             ' is switched to Access for the whole expansion. booBE records whether it was SQL
             ' Server so the Finally block can switch it back.
-            ADConnectionManager.BackEndDatabase = DATABASE_TYPE.MSACCESS
+            ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
 
             Dim Directory As String
             Dim pstrDomainName As String
@@ -229,7 +229,7 @@ Partial Public Class frmModifyPermissions
             MainPanel.Refresh()
 
             If booBE = True Then
-                ADConnectionManager.BackEndDatabase = DATABASE_TYPE.SQLSERVER
+                ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
             End If
 
         Catch ex As Exception
@@ -238,7 +238,7 @@ Partial Public Class frmModifyPermissions
             ' Runs on success and on exception, so a failed expansion never leaves the shared
             ' backend setting on Access.
             If booBE = True Then
-                ADConnectionManager.BackEndDatabase = DATABASE_TYPE.SQLSERVER
+                ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
             End If
         End Try
 
@@ -299,7 +299,7 @@ Partial Public Class frmModifyPermissions
             ' REPORT_ID with "Report" removed must parse as a Short. For example "Report230" gives
             ' 230. Text that is not a number, or a value past 32767, throws and is logged.
             ' Collection only runs when the number is above 220.
-            booleValueofID = CShort(VB.Replace(REPORT_ID, "Report", ""))
+            booleValueofID = CShort(VB.Replace(ReportHelpers.REPORT_ID, "Report", ""))
             If booleValueofID > 220 Then
                 Dim _objLabels As System.Collections.Generic.List(Of String) = New System.Collections.Generic.List(Of String)
                 Dim objValues As System.Collections.Generic.Dictionary(Of String, String) = New System.Collections.Generic.Dictionary(Of String, String)
@@ -311,7 +311,7 @@ Partial Public Class frmModifyPermissions
                 If blnIsRefresh = False Then
                     ' Without a refresh, shares are collected only when AnyStatusMissing reports a
                     ' missing status for the label. A refresh always collects again.
-                    If Me.AnyStatusMissing(_objLabels, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = DATABASE_TYPE.MSACCESS, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) Then
+                    If Me.AnyStatusMissing(_objLabels, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) Then
                         CollectShareFolders(_objLabels, False)
                     End If
                 Else
@@ -335,7 +335,7 @@ Partial Public Class frmModifyPermissions
             If colSharedFoldersInfo Is Nothing Then colSharedFoldersInfo = New Microsoft.VisualBasic.Collection
 
             Dim booleValueofID As Short
-            booleValueofID = CShort(VB.Replace(REPORT_ID, "Report", ""))
+            booleValueofID = CShort(VB.Replace(ReportHelpers.REPORT_ID, "Report", ""))
             If booleValueofID > 220 Then
 
                 Dim _objLabels As System.Collections.Generic.List(Of String) = New System.Collections.Generic.List(Of String)
@@ -347,7 +347,7 @@ Partial Public Class frmModifyPermissions
                 System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
                 If blnIsRefresh = False Then
-                    If Me.AnyStatusMissing(_objLabels, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = DATABASE_TYPE.MSACCESS, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) Then
+                    If Me.AnyStatusMissing(_objLabels, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) Then
                         CollectShareFolders(_objLabels, False)
                     End If
                 Else
@@ -356,7 +356,7 @@ Partial Public Class frmModifyPermissions
                 End If
                 ' When called from AfterExpandNode the backend has been forced to Access, so the
                 ' IIf here picks DbName and LoadSharesToTreeView takes its Access branch.
-                LoadSharesToTreeView(_objLabels, ReferenceNode, IIf(ADConnectionManager.BackEndDatabase = DATABASE_TYPE.MSACCESS, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator"), True, ISProfile)
+                LoadSharesToTreeView(_objLabels, ReferenceNode, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator"), True, ISProfile)
 
                 System.Windows.Forms.Cursor.Current = Cursors.Default
             End If
@@ -398,11 +398,11 @@ Partial Public Class frmModifyPermissions
 
                 ' Replaced on every call, so it never mixes results from an earlier load.
                 colSharedFoldersInfo = New Microsoft.VisualBasic.Collection
-                If ADConnectionManager.BackEndDatabase = DATABASE_TYPE.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objConnection = CreateObject("ADODB.Connection")
-                    If OpenConnection(objConnection, p_strDBPath) = True Then
+                    If ReportHelpers.OpenConnection(objConnection, p_strDBPath) = True Then
                         objRecordset = CreateObject("ADODB.Recordset")
-                        If OpenRecordSet(objRecordset, "Select * from [tblShares] where [ServerName] in (" & pstrAllComputers & ")", objConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly) = True Then
+                        If ReportHelpers.OpenRecordSet(objRecordset, "Select * from [tblShares] where [ServerName] in (" & pstrAllComputers & ")", objConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly) = True Then
 
 
                             Do While Not objRecordset.EOF
@@ -410,13 +410,13 @@ Partial Public Class frmModifyPermissions
                                 Call AddSharesToRespectiveDomain(objRecordset("DomainName").Value, objRecordset("ServerName").Value, objRecordset("Share Path").Value, p_refParentNode, bln, isprofile)
                                 objRecordset.MoveNext()
                             Loop
-                            CloseRecordset(objRecordset, True)
+                            ReportHelpers.CloseRecordset(objRecordset, True)
                         End If
-                        CloseConnection(objConnection)
+                        ReportHelpers.CloseConnection(objConnection)
                     End If
 
-                ElseIf ADConnectionManager.BackEndDatabase = DATABASE_TYPE.SQLSERVER Then
-                    If OpenDBConnectionEx(objConnection, p_strDBPath) = True Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+                    If ReportHelpers.OpenDBConnectionEx(objConnection, p_strDBPath) = True Then
                         ' On SQL Server the table name is p_strTableName followed by tblShares.
                         ' The Access file uses tblShares unchanged.
                         If OpenRecordsetEx(objConnection, objRecordset, "Select * from [" & p_strTableName & "tblShares] where [ServerName] in (" & pstrAllComputers & ")") = True Then
@@ -424,9 +424,9 @@ Partial Public Class frmModifyPermissions
                                 Call AddSharesToRespectiveDomain(objRecordset("DomainName").Value, objRecordset("ServerName").Value, objRecordset("Share Path").Value, p_refParentNode, bln, isprofile)
                                 objRecordset.MoveNext()
                             Loop
-                            CloseRecordsetEx(objRecordset)
+                            ReportHelpers.CloseRecordsetEx(objRecordset)
                         End If
-                        CloseDBConnectionEx(objConnection)
+                        ReportHelpers.CloseDBConnectionEx(objConnection)
                     End If
                 End If
 

@@ -435,7 +435,7 @@ Partial Public Class frmModifyPermissions
     End Function
 
 
-    Private Sub UpdateButtonClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnUpdate.Click
+    Private Sub UpdateButtonClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles SecondActionButton.Click
         Dim Permissionmodifier As New PermissionManagerinfo
         Dim StrMsg As String = String.Empty
         Dim objinheritmode As Short
@@ -562,8 +562,8 @@ Partial Public Class frmModifyPermissions
             Else
                 _newPermissions = String.Empty
                 _oldPermissions = String.Empty
-                ModifierLog(Nothing, "New Values:", shareEnum.Shares(0).sharepath, selectedaccountname, DescribeAdvancedAllowAndDenyMask(), True, InheritanceDescription(shareEnum.Shares(0).sharepath, objrightmode, objinheritmode))
-                DescribeAdvancedAllowAndDenyMask()
+                ModifierLog(Nothing, "New Values:", shareEnum.Shares(0).sharepath, selectedaccountname, CheckforExistingAllowandDenyfolderPermission(), True, InheritanceDescription(shareEnum.Shares(0).sharepath, objrightmode, objinheritmode))
+                CheckforExistingAllowandDenyfolderPermission()
 
                 If Permissionmodifier.IsErrorFreeStatus Then
                     StrMsg = "Task Completed Successfully"

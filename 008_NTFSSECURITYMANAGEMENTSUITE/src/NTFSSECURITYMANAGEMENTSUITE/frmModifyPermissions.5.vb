@@ -334,7 +334,7 @@ Partial Public Class frmModifyPermissions
     ''' </summary>
     Public Function ShowWindowsConnectionDialog(ByVal handle As Integer, ByVal Servername As String) As Boolean
         Dim result As Integer
-        Dim netResource As PEAQ1 = New PEAQ1
+        Dim netResource As NetResource = New NetResource
         Dim connected As Boolean = False
         Dim remoteName As String = String.Empty
         Try
@@ -517,7 +517,7 @@ Partial Public Class frmModifyPermissions
         Dim pstrDCName As String = "", pstrDomain As String = ""
         Dim bytToken As Object = Nothing
         'Folder Path
-        FilePath = Me.txtFolderName.Text
+        FilePath = Me.ServerNameTextBox.Text
         ' One trailing backslash is removed, so "\\srv\share\" becomes "\\srv\share" before it is
         ' used as a node key.
         If Strings.Right(FilePath, 1) = "\" Then
@@ -649,10 +649,10 @@ L0:
 
 
     Private Sub ShowProcessingDialog()
-        mobjProcessingDialog = New ProcessingDialog
+        mobjProcessingDialog = New ProgressDialogController
         mobjProcessingDialog.DialogCaption = "Enumerating..."
         mobjProcessingDialog.DataCollectorObject = Me
-        mobjProcessingDialog.ProgressDialog = Global.My.Forms.frmStatusDialog
+        mobjProcessingDialog.ProgressDialog = Global.My.Forms.ProgressDialog
         ' ShowDialog is modal, so this returns only after the processing dialog closes.
         mobjProcessingDialog.ShowDialog()
     End Sub

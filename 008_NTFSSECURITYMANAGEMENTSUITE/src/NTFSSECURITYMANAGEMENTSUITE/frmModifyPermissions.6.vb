@@ -50,7 +50,7 @@ Partial Public Class frmModifyPermissions
                     ' Folders with the System attribute are neither added nor counted.
                     If (objDirectory.Attributes And FileAttributes.System) <> FileAttributes.System Then
                         If (Me.mobjProcessingDialog IsNot Nothing) Then
-                            If (mobjProcessingDialog.CancelButtonclicked <> True) Then
+                            If (NtfsSecurityReports.ReportHelpers.isReportCancelled <> True) Then
                                 ' The node key is the full directory path and the text is only the
                                 ' leaf name. The Folder branch of OnAfterNodeSelect reads Name
                                 ' back as the UNC path.
@@ -118,7 +118,7 @@ Partial Public Class frmModifyPermissions
                     trvTempNode = New TreeNode
                     trvTempNode.Text = Path.GetFileName(strFilePath)
                     If (mobjProcessingDialog IsNot Nothing) Then
-                        If (mobjProcessingDialog.CancelButtonclicked <> True) Then
+                        If (NtfsSecurityReports.ReportHelpers.isReportCancelled <> True) Then
                             ' As with folders, the key holds the full file path, which the File
                             ' branch of OnAfterNodeSelect uses as the selected path.
                             tvNode.Nodes.Add(strFilePath, trvTempNode.Text, "File", "File")

@@ -63,7 +63,7 @@ Partial Public Class frmModifyPermissions
                 ' The back end is forced to the XML document store for the whole handler. The
                 ' Finally block puts SQL Server back on every exit, including each Exit Sub inside
                 ' this Try, so any new early return stays covered.
-                ADConnectionManager.BackEndDatabase = DatabaseType.XMLDocument
+                ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
                 ResetView()
                 Me.SeventhActionButton.Enabled = False
                 Me.SixthActionButton.Enabled = False
@@ -445,9 +445,9 @@ Partial Public Class frmModifyPermissions
 
         Dim objScaninfo As New SearchInfo
 
-        IsInputAlreadyGiven = True
+        ReportHelpers.IsInputAlreadyGiven = True
         objScaninfo.IsPermissionsReport = True
-        objScaninfo.ReportID = REPORT_ID
+        objScaninfo.ReportID = ReportHelpers.REPORT_ID
         objScaninfo.EnableApplyToOption = False
         objScaninfo.OperationMode = True
         objScaninfo.HostSelectionDescriptionType = 2

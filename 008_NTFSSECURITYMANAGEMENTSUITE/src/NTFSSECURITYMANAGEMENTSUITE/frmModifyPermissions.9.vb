@@ -573,11 +573,11 @@ Partial Public Class frmModifyPermissions
 
 
     Private Sub ImportPermissionsClick(ByVal sender As Object, ByVal e As EventArgs)
-        MainForm.dlgOpenFile.FileName = ""
+        My.Forms.MainForm.dlgOpenFile.FileName = ""
         ' Only .txt files are offered.
-        MainForm.dlgOpenFile.Filter = "Text Documents (*.txt)|*.txt"
-        If (MainForm.dlgOpenFile.ShowDialog = DialogResult.OK) Then
-            _importFilePath = MainForm.dlgOpenFile.FileName
+        My.Forms.MainForm.dlgOpenFile.Filter = "Text Documents (*.txt)|*.txt"
+        If (My.Forms.MainForm.dlgOpenFile.ShowDialog = DialogResult.OK) Then
+            _importFilePath = My.Forms.MainForm.dlgOpenFile.FileName
         End If
         If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(_importFilePath) Then
 

@@ -174,7 +174,7 @@ Partial Public Class frmModifyPermissions
     ''' detaches the handlers from the old object and attaches them to the new one, and assigning
     ''' Nothing detaches them.
     ''' </summary>
-    Friend WithEvents processingDialog As NtfsSecurityReports.ProcessingDialog
+    Friend WithEvents processingDialog As NtfsSecurityReports.ProgressDialogController
 
     Friend WithEvents updateDialog As NtfsSecurityReports.ProgressDialogController
 
@@ -302,7 +302,7 @@ Partial Public Class frmModifyPermissions
     ''' failure. Passing Nothing for lpUserName and lpPassword connects with the credentials of the
     ''' current user.
     ''' </summary>
-    Private Declare Auto Function WNetAddConnection3 Lib "mpr.dll" (ByVal hWndOwner As IntPtr, <MarshalAs(UnmanagedType.Struct)> ByRef lpNetResource As PEAQ1, ByVal lpPassword As String, ByVal lpUserName As String, ByVal dwFlags As Integer) As Integer
+    Private Declare Auto Function WNetAddConnection3 Lib "mpr.dll" (ByVal hWndOwner As IntPtr, <MarshalAs(UnmanagedType.Struct)> ByRef lpNetResource As NetResource, ByVal lpPassword As String, ByVal lpUserName As String, ByVal dwFlags As Integer) As Integer
 
     ''' <summary>
     ''' With fForce True the connection is dropped even when files on it are still open. Like the
