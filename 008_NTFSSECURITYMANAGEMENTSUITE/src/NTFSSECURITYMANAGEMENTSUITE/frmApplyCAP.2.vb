@@ -28,7 +28,7 @@ Partial Public Class frmApplyCAP
     ''' </summary>
     ''' <param name="sender">Any Sender Action</param>
     ''' <param name="e">Any Event exposed by sender</param>
-    Private Sub ValidateShareList(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ValidateShareList(ByVal sender As Object, ByVal e As System.EventArgs) Handles PageDetails.Enter
 
 
         Dim strPath As String = String.Empty
@@ -99,7 +99,7 @@ Partial Public Class frmApplyCAP
     ''' </summary>
     ''' <param name="sender">Any Sender Action</param>
     ''' <param name="e">Any Event exposed by sender</param>
-    Private Sub ShowStepOneInstructions(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ShowStepOneInstructions(ByVal sender As Object, ByVal e As System.EventArgs) Handles PageFolders.Enter
         Me.NextButton.Text = "&Next"
 
         ' Step 1 is the first page, so Back is disabled.
@@ -161,7 +161,7 @@ Partial Public Class frmApplyCAP
     End Sub
 
 
-    Private Sub AddShare(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub AddShare(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddButton.Click
 
         Dim blnIsMaxLimitReached As Boolean
 
@@ -287,7 +287,7 @@ err_handler:
         WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmApplyCAPWizard", "btnAdd_Click")
     End Sub
 
-    Private Sub LoadProfileShares(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub LoadProfileShares(ByVal sender As Object, ByVal e As System.EventArgs) Handles ScanProfileCombo.SelectedIndexChanged
 
 
         Dim lstProfileListWrapper As New List(Of ShareDomainWrapper)
@@ -672,6 +672,42 @@ L_All_Set:
         objGrid.Rows(intRow).Cells(2).Value = "Remove"
         objGrid.Rows(intRow).Cells(2).Style.ForeColor = Color.Blue
         objGrid.Rows(intRow).Cells(2).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
+    End Sub
+
+    ''' <summary>Back: the previous step (the wizard's steps are MainTabs' pages in order).</summary>
+    Private Sub OnBackClicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BackButton.Click
+        If MainTabs.SelectedIndex > 0 Then MainTabs.SelectTab(MainTabs.SelectedIndex - 1)
+        NextButton.Text = "&Next"
+    End Sub
+
+    ''' <summary>Cancel: the selection is marked cancelled, so closing asks for confirmation (ConfirmCloseWizard).</summary>
+    Private Sub OnCancelClicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancelButton.Click
+        _permissionManagerInfo.IsDialogCancelled = True
+        Me.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Next moves one step on (each page's Enter handler checks its step). On the summary step the
+    ''' caption is "&amp;Finish": a named template is saved (SaveSearch), an unnamed run only collects
+    ''' the selection (CollectWizardResults); both hand it back and close the wizard.
+    ''' </summary>
+    Private Sub OnNextClicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NextButton.Click
+        Dim strSearchName As String = ReportNameTextBox.Text.Trim()
+        Try
+            If NextButton.Text = "&Finish" Then
+                Cursor.Current = Cursors.WaitCursor
+                NextButton.Enabled = False
+                If String.IsNullOrEmpty(strSearchName) And Not IsSearchLoaded Then
+                    CollectWizardResults(ReportHelpers.REPORT_ID, FolderGrid, CapCombo, "<New search(unsaved)>")
+                Else
+                    SaveSearch(False, strSearchName)
+                End If
+            ElseIf MainTabs.SelectedIndex < MainTabs.TabCount - 1 Then
+                MainTabs.SelectTab(MainTabs.SelectedIndex + 1)
+            End If
+        Catch ex As Exception
+            WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmApplyCAPWizard", "save search")
+        End Try
     End Sub
 
 End Class

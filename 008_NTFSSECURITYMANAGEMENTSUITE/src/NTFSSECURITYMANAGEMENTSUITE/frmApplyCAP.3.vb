@@ -36,7 +36,7 @@ Partial Public Class frmApplyCAP
     'calls ProcessSpecicUserShareInput
     'calls ProcessServerShareInput
     '*******************************************************************
-    Private Sub ShowEnterpriseSelection(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ShowEnterpriseSelection(ByVal sender As Object, ByVal e As System.EventArgs) Handles BrowseButton.Click
         'Start of On Error
         On Error Resume Next
         'Declare DialogResult

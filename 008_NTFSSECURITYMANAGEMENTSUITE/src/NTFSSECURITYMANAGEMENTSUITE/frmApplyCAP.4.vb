@@ -124,7 +124,7 @@ Archifound:
         Return blnFound
     End Function
 
-    Private Sub OnImportClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnImportClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ImportButton.Click
         On Error GoTo errHand
 
         My.Forms.MainForm.dlgOpenFile.FileName = ""
@@ -351,13 +351,13 @@ errHand_Render:
         End If
     End Sub
 
-    Private Sub OnKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub OnKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles FolderPathTextBox.KeyDown
         If e.KeyValue = 13 Then
             AddShare(AddButton, New EventArgs())
         End If
     End Sub
 
-    Private Sub OnKeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub OnKeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles FolderPathTextBox.KeyPress
         Dim KeyAscii As Short
 
         KeyAscii = Asc(e.KeyChar)
@@ -366,11 +366,11 @@ errHand_Render:
         If KeyAscii = 0 Then e.Handled = True
     End Sub
 
-    Private Sub OnPathTextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnPathTextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles FolderPathTextBox.TextChanged
         AddButton.Enabled = Not (Len(Trim(FolderPathTextBox.Text)) = 0)
     End Sub
 
-    Private Sub CollectAvailableCap(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub CollectAvailableCap(ByVal sender As Object, ByVal e As System.EventArgs) Handles CapCombo.SelectedIndexChanged
         Try
             Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
             Dim GstrSelectedDC As String = String.Empty
@@ -491,7 +491,7 @@ errHand_Render:
 
     End Sub
 
-    Private Sub ShowSummaryStep(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ShowSummaryStep(ByVal sender As Object, ByVal e As System.EventArgs) Handles PageSummary.Enter
         ' An empty template name skips the check because saving a template is optional. A name
         ' that fails IsValidSearchReport sends the user back to the save tab.
         If (Not IsSearchLoaded) AndAlso Not String.IsNullOrEmpty(ReportNameTextBox.Text.Trim) AndAlso Not IsValidSearchReport(ReportNameTextBox.Text.Trim) Then
@@ -509,7 +509,7 @@ errHand_Render:
         NextButton.Text = "&Finish"
     End Sub
 
-    Private Sub ShowSaveTemplateStep(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ShowSaveTemplateStep(ByVal sender As Object, ByVal e As System.EventArgs) Handles PageTemplate.Enter
         ExportCurrentCapButton.Visible = False
         ExportCurrentCapButton.Enabled = False
         ExportInfoButton.Visible = False

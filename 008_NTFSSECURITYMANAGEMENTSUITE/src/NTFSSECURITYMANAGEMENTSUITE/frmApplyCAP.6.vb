@@ -341,7 +341,7 @@ Partial Public Class frmApplyCAP
 
 #Region "Statusbar"
 
-    Private Sub OnCollectPoliciesLinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
+    Private Sub OnCollectPoliciesLinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles ChangeLink.LinkClicked
         Try
             'Starts collecting available central Policies
             objStatusUpdater.StartProcess(Nothing, "CollectCAP", Nothing)
@@ -356,7 +356,7 @@ Partial Public Class frmApplyCAP
         End Try
     End Sub
 
-    Private Sub OnProcessStarted(ByVal sender As Object, ByVal e As Pelvera.Windows.Application.UI.ProcessStartEventArgs)
+    Private Sub OnProcessStarted(ByVal sender As Object, ByVal e As Pelvera.Windows.Application.UI.ProcessStartEventArgs) Handles objStatusUpdater.ProcessStart
 
         Me.objStatusUpdater.MarqueeStyle = True
         ' These names must match the strings passed to StartProcess exactly. An unknown name does
@@ -380,14 +380,14 @@ Partial Public Class frmApplyCAP
 #End Region
 
 #Region "Central Policy Rules"
-    Private Sub ClearCapDetails(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs)
+    Private Sub ClearCapDetails(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles RulesTree.AfterCollapse
         Me.CapList.Items.Clear()
         Me.AppliesToTextBox.Clear()
         Me.DescriptionTextBox.Clear()
 
     End Sub
 
-    Private Sub LoadCapDetails(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs)
+    Private Sub LoadCapDetails(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles RulesTree.AfterSelect
         Dim Xlapp As Object
         Dim condition As String
         Dim description As String

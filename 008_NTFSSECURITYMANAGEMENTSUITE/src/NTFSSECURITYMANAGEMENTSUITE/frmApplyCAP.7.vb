@@ -18,7 +18,7 @@ Partial Public Class frmApplyCAP
 #Region "Variables"
 #End Region
 
-    Private Sub HandleCellContentClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs)
+    Private Sub HandleCellContentClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles FolderGrid.CellContentClick
 
         Try
             Dim blnFolderAlreadyExists As Boolean
@@ -87,11 +87,11 @@ Partial Public Class frmApplyCAP
         End Try
     End Sub
 
-    Private Sub ResetGridCursor(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs)
+    Private Sub ResetGridCursor(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles FolderGrid.CellMouseLeave
         FolderGrid.Cursor = Cursors.Default
     End Sub
 
-    Private Sub UpdateGridCursor(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs)
+    Private Sub UpdateGridCursor(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles FolderGrid.CellMouseMove
         Try
             If Not e.RowIndex = -1 Then
                 If e.ColumnIndex = 0 Then
@@ -119,7 +119,7 @@ Partial Public Class frmApplyCAP
         End Try
     End Sub
 
-    Private Sub EnableNextStep(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub EnableNextStep(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FolderGrid.SelectionChanged
         ' This enables RemoveButton, not NextButton; NextButton is set in UpdateRemoveButtonState.
         RemoveButton.Enabled = True
     End Sub
@@ -192,24 +192,24 @@ Partial Public Class frmApplyCAP
         End With
     End Sub
 
-    Private Sub ShowAddPathTip(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ShowAddPathTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddSourceFolderInfoButton.Click
         ShowTip("Add source shared folder/file UNC path to the list" & vbCrLf & _
                 "The share UNC path " & vbCrLf & _
                 " should be in the format '\\ComputerName\SharedFolder'" & vbCrLf & vbCrLf & "Example. " & vbCrLf & _
                 "\\Rd01\sample folder" & vbCrLf & "\\fennodex1\test folder" & vbCrLf, FolderPathTextBox, "Add UNC share path", ToolTipIcon.Info)
     End Sub
 
-    Private Sub ShowProfileTip(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ShowProfileTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShareProfileInfoButton.Click
         NtfsSecurityReports.ReportHelpers.ShowTipForUserProfile(ToolTipTwo, ScanProfileCombo, ScanProfileCombo)
     End Sub
 
-    Private Sub ShowImportTip(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ShowImportTip(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ImportInfoButton.Click
         ShowTip("The file should contain the UNC sharepath" & vbCrLf & _
                 "in the format '\\ComputerName\SharedFolder' with each entry in a separate line." & vbCrLf & vbCrLf & "Example. " & vbCrLf & _
                 "\\fennodex1\sample folder" & vbCrLf & "\\Rd01\test folder" & vbCrLf, FolderGrid, "Import UNC sharepaths list", ToolTipIcon.Info)
     End Sub
 
-    Private Sub ShowCapReport(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ShowCapReport(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportCurrentCapButton.Click
         Dim objPermManagerReport As frmManagerReport = Nothing
         Dim objwinPermissionAnalyser As NTFSManagerAnalyser.PermissionAnalyser = Nothing
         Dim objwinPermManagerinfo As PermissionManagerinfo = Nothing
@@ -240,11 +240,11 @@ Partial Public Class frmApplyCAP
         objPermManagerReport.BringToFront()
     End Sub
 
-    Private Sub ShowExportTip(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ShowExportTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExportInfoButton.Click
         ShowTip("This command will show and export the central access policies applied on the selected share(s)/folder(s).", ExportInfoButton, "Export Current Central Access Policies", ToolTipIcon.Info)
     End Sub
 
-    Private Sub ShowChangeTip(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ShowChangeTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles ChangeInfoButton.Click
         ShowTip("This option allows the user with appropriate permissions to view and select available central access policies that can be applied to the selected share(s)/folder(s)." & vbCrLf & "Note: You must be a member of the selected shares' domain and connected to the shares from a domain-authenticated session to view Central Access Policy information.", ChangeInfoButton, "Change", ToolTipIcon.Info)
     End Sub
 
@@ -256,7 +256,7 @@ Partial Public Class frmApplyCAP
 
     End Sub
 
-    Private Sub ClearAddPlaceholderSelection(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ClearAddPlaceholderSelection(ByVal sender As Object, ByVal e As System.EventArgs) Handles FolderGrid.SelectionChanged
         Try
             Dim blnHasClickHereToAddShareFolderRow As Boolean
             For Each row As DataGridViewRow In FolderGrid.SelectedRows
