@@ -417,7 +417,7 @@ Partial Public Class frmModifyPermissions
         AddServerPanel.Width = ActionToolStrip.Width
     End Sub
 
-    Private Sub OnRefreshClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnRefreshClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Refresh.Click
         Try
             SharesTreeView.Nodes.Clear()
             NtfsSecurityReports.ReportHelpers.FillTreeWithDomainsEXWithSeperator(SharesTreeView, False, False, "computers", False)

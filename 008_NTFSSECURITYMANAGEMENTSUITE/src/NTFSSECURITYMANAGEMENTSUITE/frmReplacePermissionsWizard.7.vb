@@ -218,7 +218,7 @@ Partial Public Class frmReplacePermissionsWizard
     Private Sub OnWizardLoad(ByVal sender As System.Object, ByVal e As System.EventArgs)
     End Sub
 
-    Private Sub OnColumnClickSort(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.ColumnClickEventArgs)
+    Private Sub OnColumnClickSort(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.ColumnClickEventArgs) Handles AccountListView.ColumnClick
 
         Dim clickedCol As ColumnHeader = AccountListView.Columns(eventArgs.Column)
 
