@@ -48,5 +48,10 @@ Namespace My.Resources
                 Return CType(ResourceManager.GetObject("_027_folder_search"), System.Drawing.Bitmap)
             End Get
         End Property
+        Friend ReadOnly Property deleteicon() As System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("deleteicon"), System.Drawing.Bitmap)
+            End Get
+        End Property
     End Module
 End Namespace
