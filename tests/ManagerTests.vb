@@ -155,4 +155,55 @@ Public Class ManagerTests
         Assert.Contains("NTFS Share Evaluator-AddNewAccounts", File.ReadAllText(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)))
     End Sub
 
+    ' The manager's local settings file, as the main program's start makes it (CheckDb("Filter")).
+    Private Function ManagerTables(ByVal strFile As String) As List(Of String)
+        Dim lstNames As New List(Of String)
+        Dim objCatalog As Object = CreateObject("ADOX.Catalog")
+        objCatalog.ActiveConnection = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strFile
+        For Each objTable As Object In objCatalog.Tables
+            lstNames.Add(objTable.Name)
+        Next
+        Return lstNames
+    End Function
+
+    <Fact>
+    Public Sub CheckDb_CreatesTheManagerSettingsFileAndKeepsItOnTheNextStart()
+        Dim objData As New DataHandler()
+        objData.GStr_Path = mDataFolder & Path.DirectorySeparatorChar
+        Assert.True(objData.CheckDb("Filter"))
+        Dim strFile As String = objData.DbName("Filter")
+        Assert.Contains("tblManagerSelectedApplyRules", ManagerTables(strFile))
+        Assert.Contains("tblRevokeManagerFolderLevels", ManagerTables(strFile))
+
+        Dim cn As Object = Nothing
+        Assert.True(mGlob.OpenConnection(cn, strFile))
+        cn.Execute("Insert into [tblManagerScheduledReports] ([TaskName], [Report Name]) values ('Nightly', 'Grant')")
+        mGlob.CloseConnection(cn)
+        ' The second start takes the existing-file path and leaves the saved task in place.
+        Assert.True(objData.CheckDb("Filter"))
+        Assert.True(mGlob.HasData("Select * from [tblManagerScheduledReports] where [TaskName] = 'Nightly'", strFile))
+    End Sub
+
+    <Fact>
+    Public Sub CheckDb_MovesAnOldScheduleRowIntoTheReportTables()
+        Dim objData As New DataHandler()
+        objData.GStr_Path = mDataFolder & Path.DirectorySeparatorChar
+        Dim strFile As String = objData.DbName("Filter")
+        ' A settings file of the older layout: schedules in tblScheduleMast, scan settings in tblDom*.
+        CreateObject("ADOX.Catalog").Create("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strFile)
+        Dim cn As Object = Nothing
+        Assert.True(mGlob.OpenConnection(cn, strFile))
+        cn.Execute("Create Table [tblScheduleMast]  ([TaskName] Text(255), [Src Name] Text(255), [Export] Text(1), [Export Path] Text(255), [Export Format] Text(25), [Print] Text(1), [Printer] Text(255), [File Name] Text(255), [Report Title] Text(255),[Email] text(6),[Email Format] text(6),[To Address] memo,[From Address] memo,[Mail Subject] Text(255),[Mail Body] memo,[SMTP Server] text(50),[Is Zip] text(6),[Display Name] memo)")
+        cn.Execute("Create Table [tblSchedules] ([TaskName] Text(255), [Src Name] Text(255), [RLevel] Text(25), [STab] Text(50), [Option] Text(50))")
+        cn.Execute("Create table tblDomSummaryHostsList (TaskName Text(255),[Domain Name] Text(25), [Host Name] Text(25))")
+        cn.Execute("Create table tblDomScanOption (TaskName Text(255),[Domain Name] Text(25), [Option Number] Integer)")
+        cn.Execute("Insert into [tblScheduleMast] ([TaskName], [Src Name], [Export], [Printer], [File Name], [Report Title]) values ('Weekly', 'Grant', 'Y', 'HP1', 'weekly.htm', 'Weekly grants')")
+        mGlob.CloseConnection(cn)
+
+        Assert.True(objData.CheckDb("Filter"))
+        Assert.True(mGlob.HasData("Select * from [tblScheduledReports] where [TaskName] = 'Weekly' and [Report Title] = 'Weekly grants'", strFile))
+        Assert.True(mGlob.HasData("Select * from [tblManagerScheduledReports] where [TaskName] = 'Weekly'", strFile))
+        Assert.Contains("tblCriteria1", ManagerTables(strFile))
+    End Sub
+
 End Class
