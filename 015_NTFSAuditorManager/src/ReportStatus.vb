@@ -6,15 +6,15 @@ Imports NTFSSecurityManagementSuiteCommon
 ''' The state of an earlier collection as the collectors record it: tblError holds the errors,
 ''' tblStatus one row per source (Src) and report with "C" (canceled) or "D" (done) and the date.
 ''' </summary>
-Friend Module ReportStatus
+Public Module ReportStatus
 
     ''' <summary>Status from the module's Access file ("Error", "NotCollected", "Canceled", "Done").</summary>
-    Friend Function GetReportStatus(ByVal AStr_Key As String, ByVal StatusOf As String, ByVal Astr_DbName As String, ByVal ABShowMessage As Boolean, ByVal strTableResName As String, ByRef ReportGeneratedDate As String) As String
+    Public Function GetReportStatus(ByVal AStr_Key As String, ByVal StatusOf As String, ByVal Astr_DbName As String, ByVal ABShowMessage As Boolean, ByVal strTableResName As String, ByRef ReportGeneratedDate As String) As String
         Return ReadStatus(AStr_Key, StatusOf, Astr_DbName, False, ABShowMessage, "tblError", "tblStatus", ReportGeneratedDate)
     End Function
 
     ''' <summary>Status from the named error and status tables of the SQL Server database.</summary>
-    Friend Function GetReportStatusWithTableName(ByVal AStr_Key As String, ByVal StatusOf As String, ByVal Astr_DbName As String, ByVal ABShowMessage As Boolean, ByVal strErrorTableName As String, ByVal strStatusTableName As String, ByRef ReportGeneratedDate As String) As String
+    Public Function GetReportStatusWithTableName(ByVal AStr_Key As String, ByVal StatusOf As String, ByVal Astr_DbName As String, ByVal ABShowMessage As Boolean, ByVal strErrorTableName As String, ByVal strStatusTableName As String, ByRef ReportGeneratedDate As String) As String
         Return ReadStatus(AStr_Key, StatusOf, Astr_DbName, True, ABShowMessage, strErrorTableName, strStatusTableName, ReportGeneratedDate)
     End Function
 

@@ -85,10 +85,10 @@ End Class
 ''' The saved filter and column choice of the current view: tblFilter and tblCustomView of the
 ''' Filter database, for the DataHandler's domain, host and tab.
 ''' </summary>
-Friend Module ARK_Support
+Public Module ARK_Support
 
     ''' <summary>The saved filter conditions, joined with " And "; empty when none is saved.</summary>
-    Friend Function GetFilter(ByVal objDataHandler As DataHandler) As String
+    Public Function GetFilter(ByVal objDataHandler As Object) As String
         Dim lstConditions As New List(Of String)
         For Each strValue As String In ReadViewSetting(objDataHandler, "Select [Conditions] from [tblFilter] where [STab] = ? and [Domain Name] = ? and [Host Name] = ? order by [Sno]")
             If Trim(strValue) <> "" Then lstConditions.Add("(" & strValue & ")")
@@ -97,14 +97,14 @@ Friend Module ARK_Support
     End Function
 
     ''' <summary>The saved column list of the view; empty when none is saved.</summary>
-    Friend Function GetCustom(ByVal objDataHandler As DataHandler) As String
+    Public Function GetCustom(ByVal objDataHandler As Object) As String
         GetCustom = ""
         For Each strValue As String In ReadViewSetting(objDataHandler, "Select [SFields] from [tblCustomView] where [STab] = ? and [Domain Name] = ? and [Host Name] = ?")
             If Trim(strValue) <> "" Then Return strValue
         Next
     End Function
 
-    Private Function ReadViewSetting(ByVal objDataHandler As DataHandler, ByVal strQuery As String) As List(Of String)
+    Private Function ReadViewSetting(ByVal objDataHandler As Object, ByVal strQuery As String) As List(Of String)
         Dim lstValues As New List(Of String)
         Dim objConnection As Object = Nothing
         Dim objCommand As Object
