@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 Imports Microsoft.VisualBasic.Compatibility
 Imports NTFSSecurityManagementSuiteCommon
-<System.Runtime.InteropServices.ProgId("Domain_NET.Domain")> Public Class Domain
+Public Class Domain
 	
 	Dim mPobjDataHandler As New DataHandler
 	
@@ -208,7 +208,7 @@ Imports NTFSSecurityManagementSuiteCommon
 	Private ReadOnly Property CustomClause() As String
 		Get
 			
-			CustomClause = GetCustom(mPobjDataHandler)
+			CustomClause = NTFSAuditorManager.ARK_Support.GetCustom(mPobjDataHandler)
 			
 		End Get
 	End Property
@@ -216,7 +216,7 @@ Imports NTFSSecurityManagementSuiteCommon
 	Private ReadOnly Property FilterClause() As String
 		Get
 			
-			FilterClause = GetFilter(mPobjDataHandler)
+			FilterClause = NTFSAuditorManager.ARK_Support.GetFilter(mPobjDataHandler)
 			
 		End Get
 	End Property
@@ -277,7 +277,7 @@ Imports NTFSSecurityManagementSuiteCommon
 	Public ReadOnly Property IsFiltered() As Boolean
 		Get
 			
-			IsFiltered = Len(GetFilter(mPobjDataHandler)) <> 0
+			IsFiltered = Len(NTFSAuditorManager.ARK_Support.GetFilter(mPobjDataHandler)) <> 0
 			
 		End Get
 	End Property
@@ -285,7 +285,7 @@ Imports NTFSSecurityManagementSuiteCommon
 	Public ReadOnly Property IsCustomized() As Boolean
 		Get
 			
-			IsCustomized = Len(GetCustom(mPobjDataHandler)) <> 0
+			IsCustomized = Len(NTFSAuditorManager.ARK_Support.GetCustom(mPobjDataHandler)) <> 0
 			
 		End Get
 	End Property
@@ -336,11 +336,11 @@ Imports NTFSSecurityManagementSuiteCommon
 			Else
 				
 				If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-					AStr_Status = GetReportStatus(.GStr_Domain, .CollectionKey, .DbName("."), .GStr_Interactive = "Y", .GetTableResName("."), GeneratedDate)
+					AStr_Status = NTFSAuditorManager.ReportStatus.GetReportStatus(.GStr_Domain, .CollectionKey, .DbName("."), .GStr_Interactive = "Y", .GetTableResName("."), GeneratedDate)
 				ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then 
 					' SQL Server keeps status and errors in timestamp-prefixed tables inside the
 					' NTFS_AUDITOR-computer name database.
-					AStr_Status = GetReportStatusWithTableName(.GStr_Domain, .CollectionKey, "" & NTFS_AUDITOR & "-" & My.Computer.Name & "", .GStr_Interactive = "Y", "" & .Gstr_TableTimeStamp & "tblError", "" & .Gstr_TableTimeStamp & "tblStatus", GeneratedDate)
+					AStr_Status = NTFSAuditorManager.ReportStatus.GetReportStatusWithTableName(.GStr_Domain, .CollectionKey, "" & NTFS_AUDITOR & "-" & My.Computer.Name & "", .GStr_Interactive = "Y", "" & .Gstr_TableTimeStamp & "tblError", "" & .Gstr_TableTimeStamp & "tblStatus", GeneratedDate)
 				End If
 				' An "Error" status gets no special handling and always leads to a new collection.
 				' "Done" returns at once with Collect already True, so finished data is never
@@ -478,9 +478,9 @@ L0:
 			' The status is read again so that the caller's AStr_Status reports the outcome of
 			' this run.
 			If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-				AStr_Status = GetReportStatus(mPobjDataHandler.GStr_Domain, mPobjDataHandler.CollectionKey, mPobjDataHandler.DbName("."), mPobjDataHandler.GStr_Interactive = "Y", mPobjDataHandler.GetTableResName("."), GeneratedDate)
+				AStr_Status = NTFSAuditorManager.ReportStatus.GetReportStatus(mPobjDataHandler.GStr_Domain, mPobjDataHandler.CollectionKey, mPobjDataHandler.DbName("."), mPobjDataHandler.GStr_Interactive = "Y", mPobjDataHandler.GetTableResName("."), GeneratedDate)
 			ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then 
-				AStr_Status = GetReportStatusWithTableName(mPobjDataHandler.GStr_Domain, mPobjDataHandler.CollectionKey, "" & NTFS_AUDITOR & "-" & My.Computer.Name & "", mPobjDataHandler.GStr_Interactive = "Y", "" & mPobjDataHandler.Gstr_TableTimeStamp & "tblError", "" & mPobjDataHandler.Gstr_TableTimeStamp & "tblStatus", GeneratedDate)
+				AStr_Status = NTFSAuditorManager.ReportStatus.GetReportStatusWithTableName(mPobjDataHandler.GStr_Domain, mPobjDataHandler.CollectionKey, "" & NTFS_AUDITOR & "-" & My.Computer.Name & "", mPobjDataHandler.GStr_Interactive = "Y", "" & mPobjDataHandler.Gstr_TableTimeStamp & "tblError", "" & mPobjDataHandler.Gstr_TableTimeStamp & "tblStatus", GeneratedDate)
 			End If
 			
 		End With

@@ -9,7 +9,6 @@ Imports Pelvera.NTFSSecurityManagementSuite.Common
 Imports System.Data.OleDb
 Imports NTFSManagerAnalyser.FilteringParams
 
-<System.Runtime.InteropServices.ProgId("Reports_NET.Reports")>
 Partial Public Class Reports
 
 #Region "Constant Definitions"

@@ -6,10 +6,6 @@ Imports Collector = NTFSSecurityManagementSuiteCommon.mGlob
 Imports NTFSSecurityManagementSuiteCommon
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
-''' <summary>
-''' The ProgId lets COM clients create this class as "Resource_NET.Resource".
-''' </summary>
-<System.Runtime.InteropServices.ProgId("Resource_NET.Resource")> _
 Public Class Resource
     Private GStrListOption As String
     Private GStrListOfShares As String
@@ -373,12 +369,12 @@ Public Class Resource
     End Property
     Private ReadOnly Property strCustom() As String
         Get
-            strCustom = Collector.GetCustom(mObj_DataHandler)
+            strCustom = NTFSAuditorManager.ARK_Support.GetCustom(mObj_DataHandler)
         End Get
     End Property
     Private ReadOnly Property strFilter() As String
         Get
-            strFilter = Collector.GetFilter(mObj_DataHandler)
+            strFilter = NTFSAuditorManager.ARK_Support.GetFilter(mObj_DataHandler)
         End Get
     End Property
     ''' <summary>
@@ -429,7 +425,7 @@ Public Class Resource
     ''' </summary>
     Public ReadOnly Property IsFiltered() As Boolean
         Get
-            IsFiltered = Len(Collector.GetFilter(mObj_DataHandler)) <> 0
+            IsFiltered = Len(NTFSAuditorManager.ARK_Support.GetFilter(mObj_DataHandler)) <> 0
         End Get
     End Property
 
@@ -438,7 +434,7 @@ Public Class Resource
     ''' </summary>
     Public ReadOnly Property IsCustomized() As Boolean
         Get
-            IsCustomized = Len(Collector.GetCustom(mObj_DataHandler)) <> 0
+            IsCustomized = Len(NTFSAuditorManager.ARK_Support.GetCustom(mObj_DataHandler)) <> 0
         End Get
     End Property
 
@@ -499,9 +495,9 @@ Public Class Resource
         ' The Access check reads the table name from GetTableResName, while SQL Server names the
         ' prefixed error and status tables directly.
         If ADConnectionManager.BackEndDatabase = 0 Then
-            AStr_Status = Collector.GetReportStatus("\\" & ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), strReportName, (mObj_DataHandler.GStr_Interactive = "Y"), ObjDataHandler.GetTableResName("."), ReportGeneratedDate)
+            AStr_Status = NTFSAuditorManager.ReportStatus.GetReportStatus("\\" & ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), strReportName, (mObj_DataHandler.GStr_Interactive = "Y"), ObjDataHandler.GetTableResName("."), ReportGeneratedDate)
         Else
-            AStr_Status = Collector.GetReportStatusWithTableName("\\" & ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), strReportName, (mObj_DataHandler.GStr_Interactive = "Y"), ObjDataHandler.Gstr_TableTimeStamp & "tblError", ObjDataHandler.Gstr_TableTimeStamp & "tblStatus", ReportGeneratedDate)
+            AStr_Status = NTFSAuditorManager.ReportStatus.GetReportStatusWithTableName("\\" & ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), strReportName, (mObj_DataHandler.GStr_Interactive = "Y"), ObjDataHandler.Gstr_TableTimeStamp & "tblError", ObjDataHandler.Gstr_TableTimeStamp & "tblStatus", ReportGeneratedDate)
         End If
         If AStr_Status = "Error" Then
             Exit Function
@@ -633,9 +629,9 @@ BeginCollection2:
         ' Status is read again after the helper returns, so AStr_Status and ReportGeneratedDate
         ' reflect this run.
         If ADConnectionManager.BackEndDatabase = 0 Then
-            AStr_Status = Collector.GetReportStatus("\\" & ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), strReportName, boolInteractive, ObjDataHandler.GetTableResName("."), ReportGeneratedDate)
+            AStr_Status = NTFSAuditorManager.ReportStatus.GetReportStatus("\\" & ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), strReportName, boolInteractive, ObjDataHandler.GetTableResName("."), ReportGeneratedDate)
         Else
-            AStr_Status = Collector.GetReportStatusWithTableName("\\" & ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), strReportName, boolInteractive, ObjDataHandler.Gstr_TableTimeStamp & "tblError", ObjDataHandler.Gstr_TableTimeStamp & "tblStatus", ReportGeneratedDate)
+            AStr_Status = NTFSAuditorManager.ReportStatus.GetReportStatusWithTableName("\\" & ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), strReportName, boolInteractive, ObjDataHandler.Gstr_TableTimeStamp & "tblError", ObjDataHandler.Gstr_TableTimeStamp & "tblStatus", ReportGeneratedDate)
         End If
     End Function
     ''' <summary>
@@ -674,7 +670,7 @@ BeginCollection2:
         If ABForced = True Then
             GoTo BeginCollection
         End If
-        AStr_Status = Collector.GetReportStatusWithTableName("\\" & ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), strReportName, boolInteractive, ObjDataHandler.Gstr_TableTimeStamp & "tblError", ObjDataHandler.Gstr_TableTimeStamp & "tblStatus", ReportGeneratedDate)
+        AStr_Status = NTFSAuditorManager.ReportStatus.GetReportStatusWithTableName("\\" & ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), strReportName, boolInteractive, ObjDataHandler.Gstr_TableTimeStamp & "tblError", ObjDataHandler.Gstr_TableTimeStamp & "tblStatus", ReportGeneratedDate)
         ' In the folder routine, Error and Done both end the run without collecting or prompting.
         If AStr_Status = "Error" Then
             Exit Function
@@ -741,7 +737,7 @@ BeginCollection2:
         LVar_Resp.GetFolderDetails(ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), ListOfShares, ListOption, ListWhat, Enumerate, SubFolderLevel, HideIdenticalPermissions, ObjDataHandler.DbName("."))
         LVar_Resp = Nothing
 
-        AStr_Status = Collector.GetReportStatusWithTableName("\\" & ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), strReportName, boolInteractive, ObjDataHandler.Gstr_TableTimeStamp & "tblError", ObjDataHandler.Gstr_TableTimeStamp & "tblStatus", ReportGeneratedDate)
+        AStr_Status = NTFSAuditorManager.ReportStatus.GetReportStatusWithTableName("\\" & ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), strReportName, boolInteractive, ObjDataHandler.Gstr_TableTimeStamp & "tblError", ObjDataHandler.Gstr_TableTimeStamp & "tblStatus", ReportGeneratedDate)
     End Function
     ''' <summary>
     ''' File collection. It follows the same status, prompt and purge rules as CollectFolders.
@@ -777,7 +773,7 @@ BeginCollection2:
         If ABForced = True Then
             GoTo BeginCollection
         End If
-        AStr_Status = Collector.GetReportStatusWithTableName("\\" & ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), strReportName, boolInteractive, mObj_DataHandler.Gstr_TableTimeStamp & "tblError", mObj_DataHandler.Gstr_TableTimeStamp & "tblStatus", ReportGenerated)
+        AStr_Status = NTFSAuditorManager.ReportStatus.GetReportStatusWithTableName("\\" & ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), strReportName, boolInteractive, mObj_DataHandler.Gstr_TableTimeStamp & "tblError", mObj_DataHandler.Gstr_TableTimeStamp & "tblStatus", ReportGenerated)
         If AStr_Status = "Error" Then
             Exit Function
         ElseIf AStr_Status = "Done" Then
@@ -841,6 +837,6 @@ BeginCollection2:
         LVar_Resp.GetFileDetails(ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), ListOfShares, Enumerate, SubFolderLevel, HideIdenticalPermissions, ObjDataHandler.DbName("."))
         LVar_Resp = Nothing
 
-        AStr_Status = Collector.GetReportStatusWithTableName("\\" & ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), strReportName, boolInteractive, mObj_DataHandler.Gstr_TableTimeStamp & "tblError", mObj_DataHandler.Gstr_TableTimeStamp & "tblStatus", ReportGenerated)
+        AStr_Status = NTFSAuditorManager.ReportStatus.GetReportStatusWithTableName("\\" & ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), strReportName, boolInteractive, mObj_DataHandler.Gstr_TableTimeStamp & "tblError", mObj_DataHandler.Gstr_TableTimeStamp & "tblStatus", ReportGenerated)
     End Function
 End Class
