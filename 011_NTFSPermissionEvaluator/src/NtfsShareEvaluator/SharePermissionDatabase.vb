@@ -13,6 +13,7 @@ Module SharePermissionDatabase
 
     Public Const MODULE_NAME As String = "NTFS Share Evaluator"
 
+    Public GObj_DataHandler As New NTFSAuditorManager.DataHandler
     Public ActionPerformed As String
 
 #Region "Reading Entries From DB"
