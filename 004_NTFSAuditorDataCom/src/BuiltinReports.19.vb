@@ -872,38 +872,4 @@ Partial Public Class BuiltinReports
         End Try
     End Sub
 
-    ''' <summary>
-    ''' Case-insensitive test of whether includingpath occurs within Path. An empty includingpath
-    ''' matches every path. A Nothing argument throws on ToUpper, which is logged and gives False.
-    ''' </summary>
-    Private Function IsFormattedPath(ByRef Path As String, ByRef includingpath As String) As Boolean
-        Dim bolPathMatched As Boolean = False
-        Dim strPath As String = String.Empty
-        Dim TextToFind As String = String.Empty
-
-        Try
-
-            strPath = Path
-            TextToFind = includingpath
-            strPath = strPath.ToUpper
-            TextToFind = TextToFind.ToUpper
-            If strPath.Contains(TextToFind) Then
-                bolPathMatched = True
-            End If
-
-        Catch ex As Exception
-
-            WriteToLog(Err.Number, Err.Description, "Built-in Reports", "IsFormattedPath")
-
-        Finally
-
-            TextToFind = Nothing
-            strPath = Nothing
-
-        End Try
-
-        Return bolPathMatched
-
-    End Function
-
 End Class

@@ -304,26 +304,6 @@ Partial Public Class BuiltinReports
 
     End Function
 
-    Private Sub LinkToEffectiveFileDetails()
-
-        Try
-
-            'Data Flow Block
-            go = New BufferBlock(Of FolderPipeline.FolderWorkItem)(New DataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount})
-
-            'Action Block
-            ku2yQZ = New ActionBlock(Of FolderPipeline.FolderWorkItem)(AddressOf ow, New ExecutionDataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
-
-            'Dataflow Link
-            go.LinkTo(ku2yQZ, New DataflowLinkOptions With {.PropagateCompletion = True})
-
-        Catch ex As Exception
-
-            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "LinkToEffectiveFileDetails")
-
-        End Try
-    End Sub
-
     Private Function TraverseFileDetailsForPowerSearch(ByVal objEffectivePermission As FolderPipeline.FolderWorkItem) As System.Threading.Tasks.Task
 
         Try

@@ -406,18 +406,6 @@ Partial Public Class BuiltinReports
 
 #Region "Search Sharepermission Details"
 
-    Private Sub LinkToEffectiveFileDetails()
-        Try
-            'Added code for DOP optimization
-            go = New BufferBlock(Of FolderPipeline.FolderWorkItem)(New DataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount})
-            ku2yQZ = New ActionBlock(Of FolderPipeline.FolderWorkItem)(New Func(Of FolderPipeline.FolderWorkItem, Task)(AddressOf pa), New ExecutionDataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
-            ' With PropagateCompletion set, completing go also completes ku2yQZ once the items
-            ' already queued have been handled.
-            go.LinkTo(ku2yQZ, New DataflowLinkOptions With {.PropagateCompletion = True})
-        Catch ex As Exception
-            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "LinkToEffectiveFileDetails")
-        End Try
-    End Sub
     ''' <summary>
     ''' A Nothing item is skipped. Errors are logged under a different label and are not rethrown,
     ''' so one failing folder does not stop the others.
