@@ -144,7 +144,7 @@ Partial Public Class BuiltinReports
 
                 ' A back end that is neither SQLserver nor SQLLite writes nothing for this
                 ' account.
-                If ADConnectionManager.BackEndDatabase = BackEndDBType.SQLserver Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ' This check is not exclusive with the full-control check below. For an
                     ' account that passes it, one of the two blocks below still runs as well.
                     If CheckNullOrEmptyArray(splitString) Then
@@ -504,7 +504,7 @@ Partial Public Class BuiltinReports
                     End If
                 Next
             End If
-            If ADConnectionManager.BackEndDatabase = BackEndDBType.SQLserver Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' Not exclusive with the full-control check below, which runs either way.
                 If CheckNullOrEmptyArray(splitString) Then
                     If Not boolDisabled Then

@@ -27,7 +27,7 @@ Partial Public Class BuiltinReports
         Dim blnIsFinished As Boolean = False
         Dim vInputTable As Object = Nothing
         Dim objInfo As Object = Nothing
-        Dim EnumerateFolderStatus As ConMGR.ConnectionStatus
+        Dim EnumerateFolderStatus As mVariables.ConMGRConnectionStatusEnum
         Dim blnIsGetConnectionObject As Boolean = False
         Dim vCoreObject As Object
         Dim blnIsEncryptReport As Boolean
@@ -71,7 +71,7 @@ Partial Public Class BuiltinReports
                 End If
             End If
 
-            EnumerateFolderStatus = ConMGR.ConnectionStatus.ConMGRConnectionStatusNotConnected
+            EnumerateFolderStatus = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected
             blnIsGetConnectionObject = True
 
             If IsInteractive = "Y" Then
@@ -87,21 +87,21 @@ Partial Public Class BuiltinReports
 
                     Dim objConnectInfo As Object = Nothing
                     If _ObjCMConnectionManager.GetConnectionObject(AssignedDomainName, objConnectInfo) Then
-                        mstrUserName = objConnectInfo.GetInfo(ConMGR.ConMGRProperty.ConMGRPropertyUserName)
-                        mstrPassword = objConnectInfo.GetInfo(ConMGR.ConMGRProperty.ConMGRPropertyPassword)
+                        mstrUserName = objConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                        mstrPassword = objConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                         objConnectInfo = Nothing
                     End If
 
                     ' A cancelled login skips the connection attempt, and mblnIsConnected keeps
                     ' its current value.
-                    If Not vCoreObject = ConMGR.ConMGRProperty.ConMGRPropertyLoginCanceled Then
+                    If Not vCoreObject = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled Then
                         mblnIsConnected = mdlConnection.ConnectToComputer(_ObjCMConnectionManager, AssignedDomainName, AssignedDomainController, "root\cimv2", mstrUserName, mstrPassword, vInputTable, blnIsGetConnectionObject, MainWindowHandle, EnumerateFolderStatus, blnIsEncryptReport, vUserName, IsLocalMachine)
                         ' When blnIsEncryptReport comes back True, the credentials are read again
                         ' from the connection manager, so later steps use what the manager holds.
                         If blnIsEncryptReport = True Then
                             If _ObjCMConnectionManager.GetConnectionObject(AssignedDomainName, objInfo) Then
-                                mstrUserName = objInfo.GetInfo(ConMGR.ConMGRProperty.ConMGRPropertyUserName)
-                                mstrPassword = objInfo.GetInfo(ConMGR.ConMGRProperty.ConMGRPropertyPassword)
+                                mstrUserName = objInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                                mstrPassword = objInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                                 objInfo = Nothing
                             End If
 

@@ -67,10 +67,10 @@ Partial Public Class BuiltinReports
         Dim strTrimmedPath As String = String.Empty
         Dim strSharePath As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Dim Query As String
                 GetShareFolderPath(strSubFolderPath, strSharePath, bFullPath)
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If bFullPath = True Then
                         ' For Access with full paths, a share path longer than 240 characters is
                         ' shortened by CreateTrimmedPath before it is stored in [SecFolderPath].
@@ -134,10 +134,10 @@ Partial Public Class BuiltinReports
         Dim strTrimmedPath As String = String.Empty
         Dim strSharePath As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Dim Query As String
                 GetShareFolderPath(strSubFolderPath, strSharePath, bFullPath)
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If bFullPath = True Then
                         If strSharePath.Length > 240 Then
                             If strSharePath.Length > 240 Then
@@ -223,7 +223,7 @@ Partial Public Class BuiltinReports
         Dim strTrimmedPath As String = String.Empty
         Dim strShareFolderPath As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Dim strSqlName As String
                 GetShareFolderPath(FolderPath, strSharePath, bFullPath)
                 ' The size check and swap must run before the connection opens, so the row goes
@@ -231,7 +231,7 @@ Partial Public Class BuiltinReports
                 If Not IsValidFileSize(CurrentPath(DatabaseName)) Then
                     DatabaseName = SwapDatabase(DatabaseName)
                 End If
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If bFullPath Then
                         ' For Access with full paths, a share path longer than 240 characters is
                         ' shortened by CreateTrimmedPath. A path of 241 characters is trimmed and

@@ -132,13 +132,13 @@ Partial Public Class BuiltinReports
             '//
             Dim query As String
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.NTFSAuditor_BackEnd_Type.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = ADConnectionManager.mGlob.backendDatabase.MSAccess Then
                 ' Only the [SecFolder/FilePath] column gets the shortened path. It is shortened
                 ' when trimming is requested and the path is longer than 240 characters.
                 ' [FullFolderPath] always receives the untrimmed folderPath.
                 GetLocationPath(folderPath, locationPath, trimLongPath)
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.NTFSAuditor_BackEnd_Type.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = ADConnectionManager.mGlob.backendDatabase.MSAccess Then
                     If (trimLongPath) AndAlso locationPath.Length > 240 AndAlso locationPath.Length > 240 Then
                         locationPath = CreateTrimmedPath(locationPath)
                     End If
@@ -194,10 +194,10 @@ Partial Public Class BuiltinReports
         Try
             Dim query As String
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.NTFSAuditor_BackEnd_Type.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = ADConnectionManager.mGlob.backendDatabase.MSAccess Then
                 GetLocationPath(folderPath, locationPath, trimLongPath)
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.NTFSAuditor_BackEnd_Type.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = ADConnectionManager.mGlob.backendDatabase.MSAccess Then
                     If (trimLongPath) AndAlso locationPath.Length > 240 AndAlso locationPath.Length > 240 Then
                         locationPath = CreateTrimmedPath(locationPath)
                     End If
@@ -295,13 +295,13 @@ Partial Public Class BuiltinReports
         Dim locationPath As String = String.Empty
         Try
             Dim query As String
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.NTFSAuditor_BackEnd_Type.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = ADConnectionManager.mGlob.backendDatabase.MSAccess Then
                 GetLocationPath(fullPath, locationPath, trimLongPath)
 
                 If Not IsValidFileSize(CurrentPath(DatabaseName)) Then
                     DatabaseName = SwapDatabase(DatabaseName)
                 End If
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.NTFSAuditor_BackEnd_Type.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = ADConnectionManager.mGlob.backendDatabase.MSAccess Then
                     If (trimLongPath) AndAlso locationPath.Length > 240 AndAlso locationPath.Length > 240 Then
                         locationPath = CreateTrimmedPath(locationPath)
                     End If
@@ -525,7 +525,7 @@ Partial Public Class BuiltinReports
 
             ' Only the Access and SQL CE 3.5 backends store a row here. The Access path passes
             ' trimLongPath as False, so its paths are never shortened.
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.NTFSAuditor_BackEnd_Type.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = ADConnectionManager.mGlob.backendDatabase.MSAccess Then
                 If IsPermissionListEmpty(permissions) AndAlso Not EDWS5Z Then
                     StoreEffectivePermissionForUserOLEDB(MtFKiZ, AssignedServerName, shareName, folderName, folderPath, accountName, "", "", "", inheritanceType, "", "", "", False, accountStatus)
                 End If

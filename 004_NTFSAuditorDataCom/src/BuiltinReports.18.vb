@@ -191,7 +191,7 @@ Partial Public Class BuiltinReports
                     Next
                 End If
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabase.SQL Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                     If isFullcontrol(permission) Then
 
@@ -244,7 +244,7 @@ Partial Public Class BuiltinReports
 
                     End If
 
-                ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabase.MsAccess Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If isFullcontrol(permission) Then
                         If effectivePermissionsSubGroup.Count > 0 Then
                             For Each member As Object In effectivePermissionsSubGroup
@@ -290,7 +290,7 @@ Partial Public Class BuiltinReports
             ' Access rows get their member SIDs in a single update after all accounts are done.
             ' The list is joined with ';', so entries a and b are written as a;b, and no update is
             ' made when the list is empty.
-            If ADConnectionManager.BackEndDatabase = BackEndDatabase.MsAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 MemberSidstr = String.Empty
                 If membersList.Count > 0 Then
                     MemberSidstr = String.Join(";", membersList.ToArray)
@@ -393,7 +393,7 @@ Partial Public Class BuiltinReports
         Dim temp As String = String.Empty
         Try
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabase.SQL Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 ' Only the SQL back end is trimmed, and for any other back end an empty string is
                 ' returned. When a '<' is present, the first 185 characters are kept and "..." is

@@ -263,7 +263,7 @@ Partial Public Class BuiltinReports
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = Enums.DBServerTypes.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 ' This check is a separate If, not part of the chain below. A full-control account
                 ' can therefore get this row with empty permission text as well as the row written
@@ -282,7 +282,7 @@ Partial Public Class BuiltinReports
                     End If
                 End If
 
-            ElseIf ADConnectionManager.BackEndDatabase = Enums.DBServerTypes.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 ' These blocks are independent in the same way as in the Access branch. Here this
                 ' write and the last one test m_ValidAccounts, while the middle one tests
@@ -310,7 +310,7 @@ Partial Public Class BuiltinReports
             ' Entries are joined with ';', so entries A and B go out as "A;B". Unlike
             ' StoreEffectivePermission, the bulk write runs even when nothing was queued, with an
             ' empty string.
-            If ADConnectionManager.BackEndDatabase = Enums.DBServerTypes.SQLServer Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 Dim totalValue As String = String.Empty
 
                 If lstToWriteEffectivePermission.Count > 0 Then
@@ -497,7 +497,7 @@ Partial Public Class BuiltinReports
 
                 ' Every row here is labelled "Explicitly assigned group" whatever the class. The
                 ' class name goes in the column where the user method writes account status.
-                If ADConnectionManager.BackEndDatabase = Enums.DBServerTypes.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     If IsFullControl(lstEffectivePermission) Then
 
@@ -560,7 +560,7 @@ Partial Public Class BuiltinReports
 
                     End If
 
-                ElseIf ADConnectionManager.BackEndDatabase = Enums.DBServerTypes.SQLServer Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                     If IsFullControl(lstEffectivePermission) Then
 
@@ -623,7 +623,7 @@ Partial Public Class BuiltinReports
             Next
 
             ' One bulk write covers all keys, and it runs only when at least one entry was queued.
-            If (ADConnectionManager.BackEndDatabase = Enums.DBServerTypes.SQLServer) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
 
                 Dim total As String = String.Empty
 

@@ -126,7 +126,7 @@ Partial Public Class BuiltinReports
                 End If
             End If
 
-            ConMGRConnectionStatus = ConMGRConstants.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected
+            ConMGRConnectionStatus = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected
             blnShowPrompt = True
             ' Non-interactive runs never prompt or connect. They only record whether the current
             ' user has rights.
@@ -144,11 +144,11 @@ Partial Public Class BuiltinReports
                     objStatus = xW9ZbZ.GetConnectionStatus(AssignedDomainName)
                     objConnectInfo = Nothing
                     If xW9ZbZ.GetConnectionObject(AssignedDomainName, objConnectInfo) Then
-                        OnDZoZ = objConnectInfo.GetInfo(ConMGRConstants.ConMGRPropertyEnum.ConMGRPropertyUserName)
-                        LfNrPZ = objConnectInfo.GetInfo(ConMGRConstants.ConMGRPropertyEnum.ConMGRPropertyPassword)
+                        OnDZoZ = objConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                        LfNrPZ = objConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                         objConnectInfo = Nothing
                     End If
-                    If Not objStatus = ConMGRConstants.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled Then
+                    If Not objStatus = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled Then
                         ' blnShowPrompt is True, so the user may be asked for credentials while
                         ' connecting to the domain controller's root\cimv2 namespace.
                         Me.bStHM = HelperModule.ConnectToComputer(xW9ZbZ, AssignedDomainName, AssignedDomainController, "root\cimv2", OnDZoZ, LfNrPZ, objConnection, blnShowPrompt, MainWindowHandle, ConMGRConnectionStatus, blnIsconnect, strMessage, blnIsLocalBinding)
@@ -156,8 +156,8 @@ Partial Public Class BuiltinReports
                             ' The credentials are read back after connecting, so that values
                             ' entered at a prompt are kept for later folders in the same domain.
                             If xW9ZbZ.GetConnectionObject(AssignedDomainName, objConnectAs) Then
-                                OnDZoZ = objConnectAs.GetInfo(ConMGRConstants.ConMGRPropertyEnum.ConMGRPropertyUserName)
-                                LfNrPZ = objConnectAs.GetInfo(ConMGRConstants.ConMGRPropertyEnum.ConMGRPropertyPassword)
+                                OnDZoZ = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                                LfNrPZ = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                                 objConnectAs = Nothing
                             End If
                         End If
@@ -277,7 +277,7 @@ Partial Public Class BuiltinReports
                     WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "FindSubFolderPermissions")
                 End If
             End If
-            ConMGRConnectionStatus = ConMGRConstants.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected
+            ConMGRConnectionStatus = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected
             blnShowPrompt = True
             If IsInteractive = "Y" Then
                 If Not String.IsNullOrEmpty(AssignedDomainName) Then
@@ -291,17 +291,17 @@ Partial Public Class BuiltinReports
                     objStatus = xW9ZbZ.GetConnectionStatus(AssignedDomainName)
                     objConnectInfo = Nothing
                     If xW9ZbZ.GetConnectionObject(AssignedDomainName, objConnectInfo) Then
-                        OnDZoZ = objConnectInfo.GetInfo(ConMGRConstants.ConMGRPropertyEnum.ConMGRPropertyUserName)
-                        LfNrPZ = objConnectInfo.GetInfo(ConMGRConstants.ConMGRPropertyEnum.ConMGRPropertyPassword)
+                        OnDZoZ = objConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                        LfNrPZ = objConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                         objConnectInfo = Nothing
 
                     End If
-                    If Not objStatus = ConMGRConstants.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled Then
+                    If Not objStatus = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled Then
                         Me.bStHM = HelperModule.ConnectToComputer(xW9ZbZ, AssignedDomainName, AssignedDomainController, "root\cimv2", OnDZoZ, LfNrPZ, objConnection, blnShowPrompt, MainWindowHandle, ConMGRConnectionStatus, blnIsconnect, strMessage, blnIsLocalBinding)
                         If blnIsconnect Then
                             If xW9ZbZ.GetConnectionObject(AssignedDomainName, objConnectAs) Then
-                                OnDZoZ = objConnectAs.GetInfo(ConMGRConstants.ConMGRPropertyEnum.ConMGRPropertyUserName)
-                                LfNrPZ = objConnectAs.GetInfo(ConMGRConstants.ConMGRPropertyEnum.ConMGRPropertyPassword)
+                                OnDZoZ = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                                LfNrPZ = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                                 objConnectAs = Nothing
                             End If
                         End If

@@ -340,10 +340,10 @@ Partial Public Class BuiltinReports
         Dim FO_FilePath_converted As String = String.Empty
         Try
             Dim strSQL As String = String.Empty
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ConvertPathToTrimmedPath(FO_SharePath, FO_FilePath_converted, showFullPath)
                 If Not IsValidFileSize(CurrentPath(DatabaseName)) Then DatabaseName = SwapDatabase(DatabaseName)
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If showFullPath Then
                         If FO_FilePath_converted.Length > 240 AndAlso FO_FilePath_converted.Length > 240 Then
                             FO_FilePath_converted = CreateTrimmedPath(FO_FilePath_converted)
@@ -405,9 +405,9 @@ Partial Public Class BuiltinReports
         Dim strSQL As String = String.Empty
         Dim FS_FileOrFolderPath_converted As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ConvertPathToTrimmedPath(FS_SharePath, FS_FileOrFolderPath_converted, showFullPath)
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If showFullPath Then
                         If FS_FileOrFolderPath_converted.Length > 240 Then
                             FS_FileOrFolderPath_converted = CreateTrimmedPath(FS_FileOrFolderPath_converted)

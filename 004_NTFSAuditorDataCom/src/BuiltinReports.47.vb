@@ -28,7 +28,7 @@ Partial Public Class BuiltinReports
         Try
             'To Store Data in to Database
             'If Database Type is Access
-            If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.Database.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 'To Store Data in to Database
                 GetFileFolderPath(FolderPath, strFilePath, IsFolder)
@@ -40,7 +40,7 @@ Partial Public Class BuiltinReports
                     DatabaseName = SwapDatabase(DatabaseName)
                 End If
 
-                If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.Database.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Only folder paths over 240 characters are shortened, and only for Access.
                     ' The Full Path column still receives the untrimmed FolderPath.
                     If IsFolder AndAlso strFilePath.Length > 240 AndAlso strFilePath.Length > 240 Then
@@ -144,10 +144,10 @@ Partial Public Class BuiltinReports
 
 
         Try
-            If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.Database.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GetFileFolderPath(FolderPath, strFilePath, IsFolder)
 
-                If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.Database.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If IsFolder AndAlso strFilePath.Length > 240 AndAlso strFilePath.Length > 240 Then
                         strFilePath = CreateTrimmedPath(strFilePath)
                     End If

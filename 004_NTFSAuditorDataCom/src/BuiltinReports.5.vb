@@ -26,7 +26,7 @@ Partial Public Class BuiltinReports
         Dim testNameIncludeafter As String = ""
         Dim testNameIncludeOnylon As String = ""
         Dim testNameIncludeLeaf As String = ""
-        Dim connectStatus As ConnectionSupport.ConMGRConstants.ConMGRConnectionStatus
+        Dim connectStatus As mVariables.ConMGRConnectionStatusEnum
         Dim connectionStatus As Object
         Dim accCreated As Boolean = False
         Dim ReturnStatus As Boolean
@@ -70,7 +70,7 @@ Partial Public Class BuiltinReports
                 End If
             End If
 
-            connectStatus = ConnectionSupport.ConMGRConstants.ConMGRConnectionStatus.ConMGRConnectionStatusNotConnected
+            connectStatus = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected
             accCreated = True
             If IsInteractive = "Y" Then
                 If Not String.IsNullOrEmpty(AssignedDomainName) Then
@@ -85,22 +85,22 @@ Partial Public Class BuiltinReports
                     connectionStatus = m_ConnectionManager.GetConnectionStatus(AssignedDomainName)
                     connectAsObj = Nothing
                     If m_ConnectionManager.GetConnectionObject(AssignedDomainName, connectAsObj) Then
-                        m_LoggedinUserName = connectAsObj.GetInfo(ConnectionSupport.ConMGRConstants.ConMGRProperty.ConMGRPropertyUserName)
-                        m_LoggedinPassword = connectAsObj.GetInfo(ConnectionSupport.ConMGRConstants.ConMGRProperty.ConMGRPropertyPassword)
+                        m_LoggedinUserName = connectAsObj.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                        m_LoggedinPassword = connectAsObj.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                         connectAsObj = Nothing
 
                     End If
                     ' The connection attempt is skipped when the connection manager reports the
                     ' login as cancelled.
-                    If Not (connectionStatus = ConnectionSupport.ConMGRConstants.ConMGRProperty.ConMGRPropertyLoginCanceled) Then
+                    If Not (connectionStatus = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled) Then
                         m_bStatus = ConnectionSupport.ConnectionFunctions.ConnectToComputer(m_ConnectionManager, AssignedDomainName, AssignedDomainController, "root\cimv2", m_LoggedinUserName, m_LoggedinPassword, ConnectAsLoggedIn, accCreated, MainWindowHandle, connectStatus, ReturnStatus, accountObject, bIsLocalBinding)
 
                         ' After a successful connect, credentials are re-read from the connection
                         ' object so later account status queries use the ones actually accepted.
                         If ReturnStatus Then
                             If m_ConnectionManager.GetConnectionObject(AssignedDomainName, connectedObj) Then
-                                m_LoggedinUserName = connectedObj.GetInfo(ConnectionSupport.ConMGRConstants.ConMGRProperty.ConMGRPropertyUserName)
-                                m_LoggedinPassword = connectedObj.GetInfo(ConnectionSupport.ConMGRConstants.ConMGRProperty.ConMGRPropertyPassword)
+                                m_LoggedinUserName = connectedObj.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                                m_LoggedinPassword = connectedObj.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                                 connectedObj = Nothing
                             End If
                         End If
@@ -408,7 +408,7 @@ Partial Public Class BuiltinReports
         ''' </summary>
         Private Sub StoreEffectiveDACPermissionForUser(ByVal lstDACPermissions As List(Of String), ByVal strAccountName As String, ByVal strDomainName As String, ByVal shareFolder As String, ByVal displayFolderName As String, ByVal folderName As String, ByVal strFolderOwner As String)
             Dim connectionStatus As Object
-            Dim connectStatus As ConnectionSupport.ConMGRConstants.ConMGRConnectionStatus
+            Dim connectStatus As mVariables.ConMGRConnectionStatusEnum
             Dim ReturnStatus As Boolean
             Dim connectAs As String = String.Empty
         Dim strSIdUser As String = String.Empty
@@ -442,17 +442,17 @@ Partial Public Class BuiltinReports
                         connectionStatus = m_ConnectionManager.GetConnectionStatus(AssignedDomainName)
                         connectAsObj = Nothing
                         If m_ConnectionManager.GetConnectionObject(AssignedDomainName, connectAsObj) Then
-                            m_LoggedinUserName = connectAsObj.GetInfo(ConnectionSupport.ConMGRConstants.ConMGRProperty.ConMGRPropertyUserName)
-                            m_LoggedinPassword = connectAsObj.GetInfo(ConnectionSupport.ConMGRConstants.ConMGRProperty.ConMGRPropertyPassword)
+                            m_LoggedinUserName = connectAsObj.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                            m_LoggedinPassword = connectAsObj.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                             connectAsObj = Nothing
                         End If
-                        If Not (connectionStatus = ConnectionSupport.ConMGRConstants.ConMGRProperty.ConMGRPropertyLoginCanceled) Then
+                        If Not (connectionStatus = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled) Then
                             m_bStatus = ConnectionSupport.ConnectionFunctions.ConnectToComputer(m_ConnectionManager, AssignedDomainName, AssignedDomainController, "root\cimv2", m_LoggedinUserName, m_LoggedinPassword, ConnectAsLoggedIn, accCreated, MainWindowHandle, connectStatus, ReturnStatus, accountObject, bIsLocalBinding)
 
                             If ReturnStatus Then
                                 If m_ConnectionManager.GetConnectionObject(AssignedDomainName, connectedObj) Then
-                                    m_LoggedinUserName = connectedObj.GetInfo(ConnectionSupport.ConMGRConstants.ConMGRProperty.ConMGRPropertyUserName)
-                                    m_LoggedinPassword = connectedObj.GetInfo(ConnectionSupport.ConMGRConstants.ConMGRProperty.ConMGRPropertyPassword)
+                                    m_LoggedinUserName = connectedObj.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                                    m_LoggedinPassword = connectedObj.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                                     connectedObj = Nothing
                                 End If
                             End If

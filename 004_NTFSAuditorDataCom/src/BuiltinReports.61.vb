@@ -419,9 +419,9 @@ L1:
         Try
             ' The Access branch builds the INSERT as literal text through Quotes. Any other back
             ' end goes to the parameterized SQL Server insert.
-            If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess Then
                 GetDisplayFolderPath(strFullFolderPath, strFolderPath, blnTrimPath)
-                If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess Then
                     ' Paths are shortened only when blnTrimPath is True and the display path
                     ' exceeds 240 characters. Every call in this class passes False.
                     If blnTrimPath Then

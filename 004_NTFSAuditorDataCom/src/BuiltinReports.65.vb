@@ -150,7 +150,7 @@ Partial Public Class BuiltinReports
             If IncludeErrorDetails AndAlso Not String.IsNullOrEmpty(strErrorMessage) Then
                 ' For the Jet backend the stored text is shortened before the error suffix is
                 ' added, because Jet text fields hold at most 255 characters.
-                If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndType.Jet) Then
+                If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     ' This is an exact text match, so a localized or reworded framework message is
                     ' kept in full.
                     If String.Equals(strErrorMessage, "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters.") Then

@@ -470,7 +470,7 @@ Partial Public Class BuiltinReports
             End If
             If IncludeErrorDetails Then
                 If Not String.IsNullOrEmpty(ErrorInformation) Then
-                    If ADConnectionManager.BackEndDatabase = AppBackEndDatabase.SQLServer Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         ' The long-path message is shortened only for SQL Server, and only when it
                         ' matches this text exactly.
                         If ErrorInformation = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then

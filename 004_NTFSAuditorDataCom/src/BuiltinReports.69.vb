@@ -112,7 +112,7 @@ Partial Public Class BuiltinReports
                     ' shortened, and names and paths are cut before the error text is appended. A
                     ' 250-character path keeps its first 170 characters, followed by " <message>
                     ' ".
-                    If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         If ExceptionMessage = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
                             ExceptionMessage = "The specified path, file name, or both are too long."
                         End If

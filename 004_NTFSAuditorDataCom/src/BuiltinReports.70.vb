@@ -92,7 +92,7 @@ Partial Public Class BuiltinReports
             If IncludeErrorDetails Then
 
                 If Not String.IsNullOrEmpty(vError) Then
-                    If ADConnectionManager.BackEndDatabase = DatabaseType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ' Matched on the exact English message text; any other wording is kept in
                         ' full.
                         If vError = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
