@@ -145,7 +145,7 @@ Partial Public Class BuiltinReports
                 End If
                 query = "INSERT INTO " & tableName & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Effective Permissions],[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) VALUES (" & SqlUtility.Quotes(hostName) & "," & SqlUtility.Quotes(shareName) & "," & SqlUtility.Quotes(folderName) & "," & SqlUtility.Quotes(locationPath) & "," & SqlUtility.Quotes(userGroupName) & "," & SqlUtility.Quotes(effectivePermissions) & "," & SqlUtility.Quotes(accountType) & "," & SqlUtility.Quotes(inheritanceType) & "," & SqlUtility.Quotes(members) & "," & SqlUtility.Quotes(memberType) & "," & SqlUtility.Quotes(subGroupMembers) & "," & SqlUtility.Quotes(folderPath) & ")"
 
-                If mGlob.OpenOLEDBConnection(connection, CurrentPath(DatabaseName)) = True Then
+                If HfayH.HYMIw.OpenOLEDBConnection(connection, CurrentPath(DatabaseName)) = True Then
                     Try
                         Using command As New OleDbCommand()
                             With command
@@ -163,7 +163,7 @@ Partial Public Class BuiltinReports
                         returnStatus = False
                     End Try
                 End If
-                mGlob.CloseOLEDBConnection(connection)
+                HfayH.HYMIw.CloseOLEDBConnection(connection)
             Else
 
                 returnStatus = StoreEffectivePermissionForUserSQL(tableName, hostName, shareName, folderName, folderPath, userGroupName, effectivePermissions, extraInfo1, extraInfo2, accountType, inheritanceType, members, memberType, subGroupMembers, trimLongPath)
@@ -173,7 +173,7 @@ Partial Public Class BuiltinReports
         Finally
             ' This close in Finally also runs on the exception path, so the connection opened
             ' above is released whatever happens.
-            mGlob.CloseOLEDBConnection(connection)
+            HfayH.HYMIw.CloseOLEDBConnection(connection)
             connection = Nothing
             dbWrite = Nothing
             volumeSerial = Nothing

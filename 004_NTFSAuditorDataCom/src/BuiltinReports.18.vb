@@ -70,20 +70,20 @@ Partial Public Class BuiltinReports
                 dictAceList.TryGetValue(item + "$AllowNI", NIAllow)
                 dictAceList.TryGetValue(item + "$DenyNI", NIDeny)
 
-                strAllow = ReplaceLastComma(strAllow)
-                strDeny = ReplaceLastComma(strDeny)
-                NIAllow = ReplaceLastComma(NIAllow)
-                NIDeny = ReplaceLastComma(NIDeny)
+                strAllow = RemoveDuplicatePermissions(strAllow)
+                strDeny = RemoveDuplicatePermissions(strDeny)
+                NIAllow = RemoveDuplicatePermissions(NIAllow)
+                NIDeny = RemoveDuplicatePermissions(NIDeny)
 
                 ' The order matters: inherited allow is first resolved against inherited deny,
                 ' that result is appended to the non-inherited allow, and only then is the
                 ' non-inherited deny applied. A deny set directly on the object is therefore
                 ' checked against everything granted, including rights that came through
                 ' inheritance.
-                EffectivePermission(strAllow, strDeny, MyMapPermission)
+                ComputeEffectivePermissions(strAllow, strDeny, MyMapPermission)
                 NIAllow = NIAllow & MyMapPermission
-                EffectivePermission(NIAllow, NIDeny, CompareString)
-                CompareString = ReplaceLastComma(CompareString)
+                ComputeEffectivePermissions(NIAllow, NIDeny, CompareString)
+                CompareString = RemoveDuplicatePermissions(CompareString)
 
                 ' Only the result of the second EffectivePermission pass is kept as the final
                 ' permission string.
@@ -91,7 +91,7 @@ Partial Public Class BuiltinReports
                 MyMapPermission &= CompareString
 
 
-                MyMapPermission = ReplaceLastComma(MyMapPermission)
+                MyMapPermission = RemoveDuplicatePermissions(MyMapPermission)
 
                 ' The dictionary key must be a valid SID string. A malformed key throws here, and
                 ' the Catch below then ends processing of every key still left in the loop.
@@ -179,7 +179,7 @@ Partial Public Class BuiltinReports
                 ' Each non-empty '#'-separated entry becomes one line followed by a trailing
                 ' space. For example, Read#Write# gives "Read " and "Write " on two lines.
                 Dim permission() As String = Split(MyMapPermission, "#")
-                If Not arrayIsNullOrEmpty(permission) Then
+                If Not IsArrayEmpty(permission) Then
                     For counter As Integer = 0 To permission.Length - 1
                         If Not String.IsNullOrEmpty(permission(counter)) Then
                             If Not String.IsNullOrEmpty(sb.ToString()) Then
@@ -216,7 +216,7 @@ Partial Public Class BuiltinReports
 
                     ' An empty permission list is stored as the text Full control. Otherwise the
                     ' '#'-separated entries collected in sb are stored.
-                    If arrayIsNullOrEmpty(permission) Then
+                    If IsArrayEmpty(permission) Then
 
                         If effectivePermissionsSubGroup.Count > 0 Then
                             For Each member As Object In effectivePermissionsSubGroup
@@ -258,7 +258,7 @@ Partial Public Class BuiltinReports
                         End If
 
                     End If
-                    If arrayIsNullOrEmpty(permission) Then
+                    If IsArrayEmpty(permission) Then
                         If effectivePermissionsSubGroup.Count > 0 Then
                             For Each member As Object In effectivePermissionsSubGroup
                                 strMembers = member.Members

@@ -74,24 +74,24 @@ Partial Public Class BuiltinReports
             dctParsedExplicitAndInheritedPermListForSID.TryGetValue(sid + "$AllowNI", strAllowNI)
             dctParsedExplicitAndInheritedPermListForSID.TryGetValue(sid + "$DenyNI", strDenyNI)
 
-            strAllow = MergeStringWithHash(strAllow)
-            strDeny = MergeStringWithHash(strDeny)
-            strAllowNI = MergeStringWithHash(strAllowNI)
-            strDenyNI = MergeStringWithHash(strDenyNI)
+            strAllow = RemoveDuplicatePermissions(strAllow)
+            strDeny = RemoveDuplicatePermissions(strDeny)
+            strAllowNI = RemoveDuplicatePermissions(strAllowNI)
+            strDenyNI = RemoveDuplicatePermissions(strDenyNI)
 
             ' The first merge result is appended to the $AllowNI text. The second merge then takes
             ' the inherited and non-inherited results together against $DenyNI, so these steps
             ' must stay in this order.
-            MergeDictionaryWithHash(strAllow, strDeny, strTemp)
+            ComputeEffectivePermissions(strAllow, strDeny, strTemp)
 
             strAllowNI = strAllowNI + strTemp
-            MergeDictionaryWithHash(strAllowNI, strDenyNI, strComment)
+            ComputeEffectivePermissions(strAllowNI, strDenyNI, strComment)
 
-            strComment = MergeStringWithHash(strComment)
+            strComment = RemoveDuplicatePermissions(strComment)
 
             strTemp = ""
             strTemp = strTemp + strComment
-            strTemp = MergeStringWithHash(strTemp)
+            strTemp = RemoveDuplicatePermissions(strTemp)
 
             Dim sidd As SecurityIdentifier
             sidd = New SecurityIdentifier(sid)
@@ -169,7 +169,7 @@ Partial Public Class BuiltinReports
 
                 ' Administrators and the single account named in adsPerformanceAnalyzerUsers
                 ' (compared ignoring case) get these two rights appended after the merge. They
-                ' then pass through the final MergeStringWithHash with the rest.
+                ' then pass through the final RemoveDuplicatePermissions with the rest.
                 If IsMemberOfAdminstrator(strAcctFriendlyName, domaininfo) Then
                     strTemp = strTemp + "Read Permissions#Change Permissions#"
                 End If
@@ -210,7 +210,7 @@ Partial Public Class BuiltinReports
 
             End If
 
-            strTemp = MergeStringWithHash(strTemp)
+            strTemp = RemoveDuplicatePermissions(strTemp)
             ' Permission lists are names each ended by '#'. "Read Permissions#Change Permissions#"
             ' splits into "Read Permissions", "Change Permissions" and a trailing empty entry,
             ' which the loop below skips. An empty strTemp splits into one empty entry.
@@ -375,21 +375,21 @@ Partial Public Class BuiltinReports
                 dctParsedExplicitAndInheritedPermList.TryGetValue(strKey + "$AllowNI", strAllowNI)
                 dctParsedExplicitAndInheritedPermList.TryGetValue(strKey + "$DenyNI", strDenyNI)
 
-                strAllow = MergeStringWithHash(strAllow)
-                strDeny = MergeStringWithHash(strDeny)
-                strAllowNI = MergeStringWithHash(strAllowNI)
-                strDenyNI = MergeStringWithHash(strDenyNI)
+                strAllow = RemoveDuplicatePermissions(strAllow)
+                strDeny = RemoveDuplicatePermissions(strDeny)
+                strAllowNI = RemoveDuplicatePermissions(strAllowNI)
+                strDenyNI = RemoveDuplicatePermissions(strDenyNI)
 
-                MergeDictionaryWithHash(strAllow, strDeny, strTemp)
+                ComputeEffectivePermissions(strAllow, strDeny, strTemp)
 
                 strAllowNI = strAllowNI + strTemp
-                MergeDictionaryWithHash(strAllowNI, strDenyNI, strComment)
+                ComputeEffectivePermissions(strAllowNI, strDenyNI, strComment)
 
-                strComment = MergeStringWithHash(strComment)
+                strComment = RemoveDuplicatePermissions(strComment)
 
                 strTemp = ""
                 strTemp = strTemp + strComment
-                strTemp = MergeStringWithHash(strTemp)
+                strTemp = RemoveDuplicatePermissions(strTemp)
 
                 Dim sid As SecurityIdentifier
                 sid = New SecurityIdentifier(strKey)
@@ -476,7 +476,7 @@ Partial Public Class BuiltinReports
 
                 End If
 
-                strTemp = MergeStringWithHash(strTemp)
+                strTemp = RemoveDuplicatePermissions(strTemp)
 
                 lstEffectivePermission = Split(strTemp, "#")
 

@@ -64,7 +64,7 @@ Partial Public Class BuiltinReports
                 type = String.Empty
                 ' Keys are the SID string plus a suffix, for example "S-1-5-32-544$Allow".
                 ' TryGetValue sets its output to Nothing when a key is absent, so the String.Empty
-                ' set above does not survive a miss and ModifyPermissionStrings receives Nothing.
+                ' set above does not survive a miss and RemoveDuplicatePermissions receives Nothing.
                 ' The NI variables are not reset per SID, but they are always overwritten here, so
                 ' nothing carries over from the previous SID.
                 GroupCon.TryGetValue(sidfile & ALLOW, AllowAce)
@@ -72,26 +72,26 @@ Partial Public Class BuiltinReports
                 GroupCon.TryGetValue(sidfile & "$AllowNI", AllowNonInherited)
                 GroupCon.TryGetValue(sidfile & "$DenyNI", denyNonInherited)
 
-                AllowAce = ModifyPermissionStrings(AllowAce)
-                denyAce = ModifyPermissionStrings(denyAce)
-                AllowNonInherited = ModifyPermissionStrings(AllowNonInherited)
-                denyNonInherited = ModifyPermissionStrings(denyNonInherited)
+                AllowAce = RemoveDuplicatePermissions(AllowAce)
+                denyAce = RemoveDuplicatePermissions(denyAce)
+                AllowNonInherited = RemoveDuplicatePermissions(AllowNonInherited)
+                denyNonInherited = RemoveDuplicatePermissions(denyNonInherited)
 
                 ' The first pass weighs every allow against every deny for this SID, and its
                 ' result is appended to the non-inherited allow string. The second pass then
                 ' weighs that combined string against the non-inherited denies only. Changing this
                 ' order changes which denies reach the stored value.
-                GetEffectivePermssions(AllowAce, denyAce, type)
+                ComputeEffectivePermissions(AllowAce, denyAce, type)
                 AllowNonInherited &= type
-                GetEffectivePermssions(AllowNonInherited, denyNonInherited, combinedNonInherited)
+                ComputeEffectivePermissions(AllowNonInherited, denyNonInherited, combinedNonInherited)
 
-                combinedNonInherited = ModifyPermissionStrings(combinedNonInherited)
+                combinedNonInherited = RemoveDuplicatePermissions(combinedNonInherited)
 
                 ' Only the normalised second-pass result is stored. The first-pass result reaches
                 ' it solely through the append above.
                 type = ""
                 type = type & combinedNonInherited
-                type = ModifyPermissionStrings(type)
+                type = RemoveDuplicatePermissions(type)
 
                 ' A key that is not a SID string throws here. The Catch below then ends the loop,
                 ' so no later SID in the dictionary gets a row.

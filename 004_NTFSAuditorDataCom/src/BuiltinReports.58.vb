@@ -173,10 +173,10 @@ Partial Public Class BuiltinReports
                     ExistingBasicDict.TryGetValue(strSID & BuiltinReports.ALLOW & "NI", sSIDAllowNI)
                     ExistingBasicDict.TryGetValue(strSID & BuiltinReports.DENY & "NI", sSIDDenyNI)
 
-                    sSIDAllow = CleanPermissionString(sSIDAllow)
-                    sSIDDeny = CleanPermissionString(sSIDDeny)
-                    sSIDAllowNI = CleanPermissionString(sSIDAllowNI)
-                    sSIDDenyNI = CleanPermissionString(sSIDDenyNI)
+                    sSIDAllow = RemoveDuplicatePermissions(sSIDAllow)
+                    sSIDDeny = RemoveDuplicatePermissions(sSIDDeny)
+                    sSIDAllowNI = RemoveDuplicatePermissions(sSIDAllowNI)
+                    sSIDDenyNI = RemoveDuplicatePermissions(sSIDDenyNI)
                     ComputeEffectivePermissions(sSIDAllow, sSIDDeny, strPermissioninfo)
 
                     ' The first-stage result is appended to the NI allow string. The second call
@@ -185,10 +185,10 @@ Partial Public Class BuiltinReports
                     sSIDAllowNI += strPermissioninfo
 
                     ComputeEffectivePermissions(sSIDAllowNI, sSIDDenyNI, strBasicPermissions)
-                    strBasicPermissions = CleanPermissionString(strBasicPermissions)
+                    strBasicPermissions = RemoveDuplicatePermissions(strBasicPermissions)
                     strPermissioninfo = ""
                     strPermissioninfo = strPermissioninfo & strBasicPermissions
-                    strPermissioninfo = CleanPermissionString(strPermissioninfo)
+                    strPermissioninfo = RemoveDuplicatePermissions(strPermissioninfo)
 
                     ' A string that is not a valid SID makes this constructor throw. The catch
                     ' then ends the whole loop, so later SIDs and the batched database insert

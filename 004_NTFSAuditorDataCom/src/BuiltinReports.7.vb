@@ -215,7 +215,7 @@ Partial Public Class BuiltinReports
                 ' database at CurrentPath(DatabaseName); any other value uses SQL Server. If
                 ' neither opens, nothing is written and nothing is logged.
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    blnOleDbOpened = mGlob.OpenOLEDBConnection(oledbConn, CurrentPath(DatabaseName))
+                    blnOleDbOpened = HfayH.HYMIw.OpenOLEDBConnection(oledbConn, CurrentPath(DatabaseName))
                 Else
                     blnSqlOpened = HfayH.HYMIw.OpenSQLConnection(sqlConn, ADConnectionManager.GetSQLDBName)
                 End If
@@ -287,7 +287,7 @@ Partial Public Class BuiltinReports
 
                 If (blnOleDbOpened = True) Or (blnSqlOpened = True) Then
                     If ADConnectionManager.BackEndDatabase = 0 Then
-                        mGlob.CloseOLEDBConnection(oledbConn)
+                        HfayH.HYMIw.CloseOLEDBConnection(oledbConn)
 
                     Else
                         HfayH.HYMIw.CloseSQLConnection(sqlConn, False)
@@ -1202,7 +1202,7 @@ Partial Public Class BuiltinReports
                 Dim blnCached As Boolean = False
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    blnOleDbOpened = mGlob.OpenOLEDBConnection(oledbConn, CurrentPath(DatabaseName))
+                    blnOleDbOpened = HfayH.HYMIw.OpenOLEDBConnection(oledbConn, CurrentPath(DatabaseName))
                 Else
                     blnSqlOpened = HfayH.HYMIw.OpenSQLConnection(sqlConn, ADConnectionManager.GetSQLDBName)
                 End If
@@ -1259,7 +1259,7 @@ Partial Public Class BuiltinReports
 
                 If (blnOleDbOpened = True) Or (blnSqlOpened = True) Then
                     If ADConnectionManager.BackEndDatabase = 0 Then
-                        mGlob.CloseOLEDBConnection(oledbConn)
+                        HfayH.HYMIw.CloseOLEDBConnection(oledbConn)
 
                     Else
                         HfayH.HYMIw.CloseSQLConnection(sqlConn, False)

@@ -170,6 +170,18 @@ Public Enum CredUIReturnCodes As Integer
 End Enum
 
 ''' <summary>The lock the report writers of one BuiltinReports share (mobjReportSync).</summary>
+''' <summary>
+''' BuiltinReports.InheritanceMode as the report selection sets it: which ACEs the search reports
+''' weigh (0 all, 1 this folder's, 2 those for subfolders and files, 3 both with the inherited and
+''' explicit exclusions).
+''' </summary>
+Public Enum InheritanceModeValues As Integer
+    ThisFolderAndSubfoldersandfiles = 0
+    ThisFolderOnly = 1
+    SubfoldersandfilesOnly = 2
+    ThisFolderSubfoldersandfiles = 3
+End Enum
+
 Friend Class ReportSyncObject
 End Class
 

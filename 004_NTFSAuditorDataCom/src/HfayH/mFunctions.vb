@@ -2094,6 +2094,33 @@ ErrorHandler:
 
     End Function
 
+    ''' <summary>
+    ''' Opens the Jet database at DataSource for the report writers; False when it cannot be opened.
+    ''' </summary>
+    Public Function OpenOLEDBConnection(ByRef dbConnection As System.Data.OleDb.OleDbConnection, ByVal DataSource As String) As Boolean
+        OpenOLEDBConnection = False
+        Try
+            dbConnection = New System.Data.OleDb.OleDbConnection("Provider = Microsoft.jet.oledb.4.0; data source = " & DataSource)
+            dbConnection.Open()
+            OpenOLEDBConnection = True
+        Catch Ex As Exception
+            WriteToLog(Err.Number, Ex.Message, mstrModuleName, "OpenOLEDBConnection")
+            OpenOLEDBConnection = False
+        End Try
+    End Function
+
+    Public Sub CloseOLEDBConnection(ByRef dbConnection As System.Data.OleDb.OleDbConnection)
+        Try
+            If dbConnection IsNot Nothing Then
+                dbConnection.Close()
+                dbConnection.Dispose()
+                dbConnection = Nothing
+            End If
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, mstrModuleName, "CloseOLEDBConnection")
+        End Try
+    End Sub
+
     Public Function ZapSQLTable(ByVal Astr_TableName As String, ByVal Astr_DbName As String, _
                         Optional ByVal astrCondition As String = "") As Boolean
 
