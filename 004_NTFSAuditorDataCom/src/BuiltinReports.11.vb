@@ -54,8 +54,8 @@ Partial Public Class BuiltinReports
                 ' The failing folder is written to both tables with the error text appended. For
                 ' example, "D:\Share" becomes "D:\Share <Access is denied> ". TYPE_FILE marks this
                 ' as a failure to list files; the subfolder failure below uses TYPE_FOLDER.
-                ybz1y(MainTable, StrServerName, c1 & (" <" & strError1 & "> "), c3 & (" <" & strError1 & "> "), TYPE_FILE, targetDirectory & (" <" & strError1 & "> "), "", True)
-                jl(MtFKiZ, StrServerName, c1 & (" <" & strError1 & "> "), c3 & (" <" & strError1 & "> "), targetDirectory & (" <" & strError1 & "> "), "", "", "", "", "", "", "", "", True, "")
+                StoreFileProperties(MainTable, StrServerName, c1 & (" <" & strError1 & "> "), c3 & (" <" & strError1 & "> "), TYPE_FILE, targetDirectory & (" <" & strError1 & "> "), "", True)
+                StoreFolderSecurity(MtFKiZ, StrServerName, c1 & (" <" & strError1 & "> "), c3 & (" <" & strError1 & "> "), targetDirectory & (" <" & strError1 & "> "), "", "", "", "", "", "", "", "", True, "")
             End If
         End If
         If fileEntries IsNot Nothing Then
@@ -97,8 +97,8 @@ Partial Public Class BuiltinReports
                 Dim c2 As String = String.Empty
                 Dim c3 As String = String.Empty
                 Call GetErrorDetailsForSaving(False, ep, (targetDirectory), c1, c2, c3)
-                ybz1y(MainTable, StrServerName, c1 & (" <" & strError3 & "> "), c3 & (" <" & strError3 & "> "), TYPE_FOLDER, targetDirectory & (" <" & strError3 & "> "), "", True)
-                jl(MtFKiZ, StrServerName, c1 & (" <" & strError3 & "> "), c3 & (" <" & strError3 & "> "), targetDirectory & (" <" & strError3 & "> "), "", "", "", "", "", "", "", "", True, "")
+                StoreFileProperties(MainTable, StrServerName, c1 & (" <" & strError3 & "> "), c3 & (" <" & strError3 & "> "), TYPE_FOLDER, targetDirectory & (" <" & strError3 & "> "), "", True)
+                StoreFolderSecurity(MtFKiZ, StrServerName, c1 & (" <" & strError3 & "> "), c3 & (" <" & strError3 & "> "), targetDirectory & (" <" & strError3 & "> "), "", "", "", "", "", "", "", "", True, "")
             End If
         End If
         If subdirectoryEntries IsNot Nothing Then

@@ -440,7 +440,7 @@ Partial Public Class BuiltinReports
 
 
                 ' ACEs are expanded only when the main-table row was added.
-                If AddObjectToMainTable(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False) = True Then
+                If StoreFileProperties(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False) = True Then
                     If strType = TYPE_FILE Then
                         SeperateUserAndGroupsFromAceListUsingDictionaryFILE(strFinalPath, strOwner, i_strFileName, i_strPermTrustee, i_strSkipadvancepermission)
                     Else
@@ -459,8 +459,8 @@ Partial Public Class BuiltinReports
                         If String.Equals(ReportId, "Report225", StringComparison.InvariantCultureIgnoreCase) Then
                             If iMWy = True Then
 
-                                AddObjectToMainTable(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
-                                InsertPermissionRecord(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
+                                StoreFileProperties(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
+                                StoreFolderSecurity(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
                             Else
 
                                 ' iMWy is read again after GetSelectedAccountsFromDB; on this
@@ -469,20 +469,20 @@ Partial Public Class BuiltinReports
 
                                 If iMWy = True Then
 
-                                    AddObjectToMainTable(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
-                                    InsertPermissionRecord(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
+                                    StoreFileProperties(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
+                                    StoreFolderSecurity(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
                                 End If
                             End If
                         Else
 
-                            AddObjectToMainTable(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
-                            InsertPermissionRecord(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
+                            StoreFileProperties(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
+                            StoreFolderSecurity(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
 
                         End If
                     Else
 
-                        AddObjectToMainTable(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
-                        InsertPermissionRecord(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
+                        StoreFileProperties(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
+                        StoreFolderSecurity(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
 
                     End If
                 End If

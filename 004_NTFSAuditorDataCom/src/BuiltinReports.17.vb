@@ -143,7 +143,7 @@ Partial Public Class BuiltinReports
                         locationPath = CreateTrimmedPath(locationPath)
                     End If
                 End If
-                query = "INSERT INTO " & tableName & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Effective Permissions],[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) VALUES (" & SqlUtility.Quotes(hostName) & "," & SqlUtility.Quotes(shareName) & "," & SqlUtility.Quotes(folderName) & "," & SqlUtility.Quotes(locationPath) & "," & SqlUtility.Quotes(userGroupName) & "," & SqlUtility.Quotes(effectivePermissions) & "," & SqlUtility.Quotes(accountType) & "," & SqlUtility.Quotes(inheritanceType) & "," & SqlUtility.Quotes(members) & "," & SqlUtility.Quotes(memberType) & "," & SqlUtility.Quotes(subGroupMembers) & "," & SqlUtility.Quotes(folderPath) & ")"
+                query = "INSERT INTO " & tableName & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Effective Permissions],[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) VALUES (" & HfayH.HYMIw.Quotes(hostName) & "," & HfayH.HYMIw.Quotes(shareName) & "," & HfayH.HYMIw.Quotes(folderName) & "," & HfayH.HYMIw.Quotes(locationPath) & "," & HfayH.HYMIw.Quotes(userGroupName) & "," & HfayH.HYMIw.Quotes(effectivePermissions) & "," & HfayH.HYMIw.Quotes(accountType) & "," & HfayH.HYMIw.Quotes(inheritanceType) & "," & HfayH.HYMIw.Quotes(members) & "," & HfayH.HYMIw.Quotes(memberType) & "," & HfayH.HYMIw.Quotes(subGroupMembers) & "," & HfayH.HYMIw.Quotes(folderPath) & ")"
 
                 If HfayH.HYMIw.OpenOLEDBConnection(connection, CurrentPath(DatabaseName)) = True Then
                     Try
@@ -202,7 +202,7 @@ Partial Public Class BuiltinReports
                         locationPath = CreateTrimmedPath(locationPath)
                     End If
                 End If
-                query = "INSERT INTO " & tableName & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Effective Permissions],[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) VALUES (" & SqlUtility.Quotes(hostName) & "," & SqlUtility.Quotes(shareName) & "," & SqlUtility.Quotes(folderName) & "," & SqlUtility.Quotes(locationPath) & "," & SqlUtility.Quotes(userGroupName) & "," & SqlUtility.Quotes(effectivePermissions) & "," & SqlUtility.Quotes(accountType) & "," & SqlUtility.Quotes(inheritanceType) & "," & SqlUtility.Quotes(members) & "," & SqlUtility.Quotes(memberType) & "," & SqlUtility.Quotes(subGroupMembers) & "," & SqlUtility.Quotes(folderPath) & ")"
+                query = "INSERT INTO " & tableName & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Effective Permissions],[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) VALUES (" & HfayH.HYMIw.Quotes(hostName) & "," & HfayH.HYMIw.Quotes(shareName) & "," & HfayH.HYMIw.Quotes(folderName) & "," & HfayH.HYMIw.Quotes(locationPath) & "," & HfayH.HYMIw.Quotes(userGroupName) & "," & HfayH.HYMIw.Quotes(effectivePermissions) & "," & HfayH.HYMIw.Quotes(accountType) & "," & HfayH.HYMIw.Quotes(inheritanceType) & "," & HfayH.HYMIw.Quotes(members) & "," & HfayH.HYMIw.Quotes(memberType) & "," & HfayH.HYMIw.Quotes(subGroupMembers) & "," & HfayH.HYMIw.Quotes(folderPath) & ")"
 
                 If connection.State = ConnectionState.Open Then
                     Try
@@ -257,7 +257,7 @@ Partial Public Class BuiltinReports
 
                 ' The table name is qualified with the configured database and the dbo schema, so
                 ' the insert does not depend on the connection's current database.
-                query = "Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & tableName & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Effective Permissions] ,[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) values (" & SqlUtility.Quotes(hostName) & "," & SqlUtility.Quotes(shareName) & "," & SqlUtility.Quotes(folderName) & "," & SqlUtility.Quotes(locationPath) & "," & SqlUtility.Quotes(userGroupName) & "," & SqlUtility.Quotes(effectivePermissions) & "," & SqlUtility.Quotes(accountType) & "," & SqlUtility.Quotes(inheritanceType) & "," & SqlUtility.Quotes(members) & "," & SqlUtility.Quotes(memberType) & "," & SqlUtility.Quotes(subGroupMembers) & "," & SqlUtility.Quotes(folderPath) & ")"
+                query = "Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & tableName & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Effective Permissions] ,[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) values (" & HfayH.HYMIw.Quotes(hostName) & "," & HfayH.HYMIw.Quotes(shareName) & "," & HfayH.HYMIw.Quotes(folderName) & "," & HfayH.HYMIw.Quotes(locationPath) & "," & HfayH.HYMIw.Quotes(userGroupName) & "," & HfayH.HYMIw.Quotes(effectivePermissions) & "," & HfayH.HYMIw.Quotes(accountType) & "," & HfayH.HYMIw.Quotes(inheritanceType) & "," & HfayH.HYMIw.Quotes(members) & "," & HfayH.HYMIw.Quotes(memberType) & "," & HfayH.HYMIw.Quotes(subGroupMembers) & "," & HfayH.HYMIw.Quotes(folderPath) & ")"
 
                 dbWrite = New SqlCommand(query, sqlConnection)
 
@@ -311,7 +311,7 @@ Partial Public Class BuiltinReports
 
                 ' [Share Path] comes from CurrentSharePath, not from a parameter, so that value
                 ' must be set for the current share before this is called.
-                query = "INSERT INTO " & tableName & "([Host Name],[Share Name],[Folder/File Name],[Folder/File Type],[Folder/File Path],[Owner],[Share Path],[Full Path]) VALUES (" & SqlUtility.Quotes(hostName) & "," & SqlUtility.Quotes(shareName) & "," & SqlUtility.Quotes(folderName) & "," & SqlUtility.Quotes(folderType) & "," & SqlUtility.Quotes(locationPath) & "," & SqlUtility.Quotes(ownerName) & "," & SqlUtility.Quotes(CurrentSharePath) & "," & SqlUtility.Quotes(fullPath) & ")"
+                query = "INSERT INTO " & tableName & "([Host Name],[Share Name],[Folder/File Name],[Folder/File Type],[Folder/File Path],[Owner],[Share Path],[Full Path]) VALUES (" & HfayH.HYMIw.Quotes(hostName) & "," & HfayH.HYMIw.Quotes(shareName) & "," & HfayH.HYMIw.Quotes(folderName) & "," & HfayH.HYMIw.Quotes(folderType) & "," & HfayH.HYMIw.Quotes(locationPath) & "," & HfayH.HYMIw.Quotes(ownerName) & "," & HfayH.HYMIw.Quotes(CurrentSharePath) & "," & HfayH.HYMIw.Quotes(fullPath) & ")"
 
                 returnStatus = ExecuteSingleSQLQuery(CurrentPath(DatabaseName), query, "StoreFileProperties")
             Else

@@ -35,8 +35,8 @@ Partial Public Class BuiltinReports
             End If
             GetServerName(objFSecurity, Username, strServerName)
             GetInheritanceType(strFilePath, ObjectType)
-            strShareName = GetShareFolderNameFromUNCPath(gStrSerialUNCPath)
-            ' The share name comes from the scan root gStrSerialUNCPath, not from strFilePath, so
+            strShareName = GetShareFolderNameFromUNCPath(strShareUNCPath)
+            ' The share name comes from the scan root strShareUNCPath, not from strFilePath, so
             ' every item in one scan gets the same share name. Only its last path segment is kept.
             strShareName = Path.GetFileName(strShareName)
             ' If ObjectType comes back as neither TYPE_FILE nor TYPE_FOLDER, the folder path and
@@ -48,8 +48,8 @@ Partial Public Class BuiltinReports
                 ' String.Equals here is ordinal and case-sensitive, so the scan root spelled with
                 ' different casing takes the other branch. For the root itself, the folder path is
                 ' the root and the folder name is its last segment.
-                If (String.Equals(gStrSerialUNCPath, strFilePath)) Then
-                    FolderPathOnly = gStrSerialUNCPath
+                If (String.Equals(strShareUNCPath, strFilePath)) Then
+                    FolderPathOnly = strShareUNCPath
                     strShareFolderName = GetShareFolderNameFromUNCPath(strFilePath)
                     strShareFolderName = Path.GetFileName(strShareFolderName)
                 Else
@@ -101,7 +101,7 @@ Partial Public Class BuiltinReports
                         PopulateDBWithBasicAccounts(ExcInh, strShareName, strShareFolderName, strFilePath, Username, InheritanceType, "", "", NotifyPropagateInh, ObjectType)
                     Else
 
-                        GetSelectedAccountsFromDB(ACEType, gStrSerialUNCPath, MainTable, MtFKiZ)
+                        GetSelectedAccountsFromDB(ACEType, strShareUNCPath, MainTable, MtFKiZ)
 
                         ' iMWy is read again after the call, so the value it holds once the call
                         ' returns decides whether this path is recorded.

@@ -95,7 +95,6 @@ Partial Public Class BuiltinReports
             If varShareFoldersList.Length <= 0 Then Exit Function
 
             For i = 0 To varShareFoldersList.Length - 1
-                Dim strShareUNCPath As String
                 strShareUNCPath = varShareFoldersList(i)
 
                 Dim strtmpFolderPath As String
@@ -298,11 +297,11 @@ Partial Public Class BuiltinReports
             End If
 
             If String.Equals(ReportId, "Report219", StringComparison.InvariantCultureIgnoreCase) Then
-                If IsFilteredRecord(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", "", False) Then
+                If StoreFolderProperties(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", "", False) Then
                     GetProcessUserAndGroupFromAceList(strShareFolderName, shareFolderCheck, strSharePath, strShareName, strFolderOwner, DomainName)
                 End If
             ElseIf Not IsFolderExists(strSharePath) Then
-                If IsFilteredRecord(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", "", False) Then
+                If StoreFolderProperties(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", "", False) Then
                     GetProcessUserAndGroupFromAceList(strShareFolderName, shareFolderCheck, strSharePath, strShareName, strFolderOwner, DomainName)
                 End If
 
@@ -321,21 +320,21 @@ Partial Public Class BuiltinReports
                             ' Report222 a row is written only if iMWy is True at one of the
                             ' two checks.
                             If iMWy Then
-                                IsFilteredRecord(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", strIsInherited, False)
+                                StoreFolderProperties(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", strIsInherited, False)
                                 WriteReportData(MtFKiZ, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strIsInherited, strApplyTo, strIsIncludeSubfolder, strNTFSPermission, strAce, "", "", "", "", "", "", False, "")
                             Else
                                 GetSelectedAccountsFromDB(ReportId, strShareUNCPath, MainTable, MtFKiZ)
                                 If iMWy Then
-                                    IsFilteredRecord(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", strIsInherited, False)
+                                    StoreFolderProperties(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", strIsInherited, False)
                                     WriteReportData(MtFKiZ, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strIsInherited, strApplyTo, strIsIncludeSubfolder, strNTFSPermission, strAce, "", "", "", "", "", "", False, "")
                                 End If
                             End If
                         Else
-                            IsFilteredRecord(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", strIsInherited, False)
+                            StoreFolderProperties(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", strIsInherited, False)
                             WriteReportData(MtFKiZ, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strIsInherited, strApplyTo, strIsIncludeSubfolder, strNTFSPermission, strAce, "", "", "", "", "", "", False, "")
                         End If
                     Else
-                        IsFilteredRecord(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", strIsInherited, False)
+                        StoreFolderProperties(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", strIsInherited, False)
                         WriteReportData(MtFKiZ, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strIsInherited, strApplyTo, strIsIncludeSubfolder, strNTFSPermission, strAce, "", "", "", "", "", "", False, "")
                     End If
                 End If
@@ -364,7 +363,7 @@ Partial Public Class BuiltinReports
                         If strSharePath.Length >= 170 Then strSharePath = strSharePath.Substring(0, 170)
                     End If
                     ' The final True marks both calls as error rows.
-                    IsFilteredRecord(MainTable, strShareName, strShareFolderName & " <" & Ex & "> ", shareFolderCheck & " <" & Ex & "> ", strSharePath & " <" & Ex & "> ", strFolderOwner, "", strIsInherited, True)
+                    StoreFolderProperties(MainTable, strShareName, strShareFolderName & " <" & Ex & "> ", shareFolderCheck & " <" & Ex & "> ", strSharePath & " <" & Ex & "> ", strFolderOwner, "", strIsInherited, True)
                     WriteReportData(MtFKiZ, strShareName, strShareFolderName & " <" & Ex & "> ", shareFolderCheck & " <" & Ex & "> ", strSharePath & " <" & Ex & "> ", strIsInherited, strApplyTo, strIsIncludeSubfolder, strNTFSPermission, strAce, "", "", "", "", "", "", True, "")
 
                 End If

@@ -320,7 +320,7 @@ Partial Public Class BuiltinReports
             ' GetInitialPath sets StrObject. If it is neither TYPE_FILE nor TYPE_FOLDER,
             ' strFileName stays empty.
             GetInitialPath(ObjectPath, StrObject)
-            ObjShare = GetShareFolderNameFromUNCPath(UNCInitialPath)
+            ObjShare = GetShareFolderNameFromUNCPath(strShareUNCPath)
             ObjShare = Path.GetFileName(ObjShare)
             If StrObject = TYPE_FILE Then
                 blnObjectIsAFolder = False
@@ -330,8 +330,8 @@ Partial Public Class BuiltinReports
                 blnObjectIsAFolder = True
                 ' The share root itself has no parent, so its own path is used for
                 ' ParentFolderPath.
-                If String.Equals(UNCInitialPath, ObjectPath) Then
-                    ParentFolderPath = UNCInitialPath
+                If String.Equals(strShareUNCPath, ObjectPath) Then
+                    ParentFolderPath = strShareUNCPath
                     strFileName = GetShareFolderNameFromUNCPath(ObjectPath)
                     strFileName = Path.GetFileName(strFileName)
                 Else
@@ -410,7 +410,7 @@ Partial Public Class BuiltinReports
                         Else
                             'this call is for assigning values from Db into variables
                             GetSelectedAccountsFromDB(ReportId,
-                              UNCInitialPath,
+                              strShareUNCPath,
                               MainTable,
                               MtFKiZ)
                             If iMWy Then

@@ -40,13 +40,13 @@ Partial Public Class BuiltinReports
 
             Call ir(dirSecurity, sourceName, ownerName)
 
-            shareName = GetShareFolderNameFromUNCPath(bjj)
+            shareName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             ' Keeps only the last segment, so "srv\data" becomes "data".
             shareName = Path.GetFileName(shareName)
 
-            ' When objectPath is bjj itself, the parent is bjj rather than one level up.
-            If (String.Equals(bjj, objectPath)) Then
-                parentPath = bjj
+            ' When objectPath is strShareUNCPath itself, the parent is strShareUNCPath rather than one level up.
+            If (String.Equals(strShareUNCPath, objectPath)) Then
+                parentPath = strShareUNCPath
                 objectName = GetShareFolderNameFromUNCPath(objectPath)
                 objectName = Path.GetFileName(objectName)
             Else

@@ -285,7 +285,7 @@ Partial Public Class BuiltinReports
             GetFolderOwner(objFolderDACPermissions, strShareName, strFolderOwner)
             Dim strDomainName As String = ""
             Dim strServerName As String = ""
-            If Write2StatisticsTable(MainTable, strShareName, shareFolder, displayFolderName, folderName, strFolderOwner, "", "", False) Then
+            If StoreFolderProperties(MainTable, strShareName, shareFolder, displayFolderName, folderName, strFolderOwner, "", "", False) Then
                 objEffectivePermission = New NTFSAuditorDynamicAccesscontrol.BuildinReportsDAC
                 For Each accessRule As System.Security.AccessControl.FileSystemAccessRule In accessCntrl
                     ' One SID can own several rules, such as allow and deny or explicit and
@@ -348,7 +348,7 @@ Partial Public Class BuiltinReports
 
                 ' Per-account rows are written only after the folder row succeeds, so no account
                 ' row exists without its folder.
-                If Write2StatisticsTable(MainTable, strShareName, shareFolder, displayFolderName, folderName, strFolderOwner, "", "", False) Then
+                If StoreFolderProperties(MainTable, strShareName, shareFolder, displayFolderName, folderName, strFolderOwner, "", "", False) Then
                     Dim objEffectivePermission As New NTFSAuditorDynamicAccesscontrol.BuildinReportsDAC
                     For Each key As String In m_AccountList.Keys
                         Dim SIDAccount As String = String.Empty

@@ -367,7 +367,7 @@ Partial Public Class BuiltinReports
             Dim transfomasettings As New ExecutionDataflowBlockOptions()
             transfomasettings.BoundedCapacity = Environment.ProcessorCount
             ' Up to ProcessorCount items are audited at once. GetFileListedAuditPermission and the
-            ' insert helpers therefore run on several threads and read RootSharePath and MainTable
+            ' insert helpers therefore run on several threads and read strShareUNCPath and MainTable
             ' concurrently.
             transfomasettings.MaxDegreeOfParallelism = Environment.ProcessorCount
 
@@ -429,7 +429,7 @@ Partial Public Class BuiltinReports
             ' The share name comes from the root share, not from the item, so every item in a run
             ' reports the same share. Path.GetFileName keeps the last segment: "srv\Data" gives
             ' "Data".
-            strShareName = GetShareFolderNameFromUNCPath(RootSharePath)
+            strShareName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strShareName = Path.GetFileName(strShareName)
 
             If strItemType = TYPE_FILE Then
@@ -440,8 +440,8 @@ Partial Public Class BuiltinReports
             ElseIf strItemType = TYPE_FOLDER Then
                 ' String.Equals is ordinal and case-sensitive. A root given with other casing or a
                 ' trailing backslash takes the subfolder branch.
-                If String.Equals(RootSharePath, strItemPath) Then
-                    strParentPath = RootSharePath
+                If String.Equals(strShareUNCPath, strItemPath) Then
+                    strParentPath = strShareUNCPath
                     strItemName = GetShareFolderNameFromUNCPath(strItemPath)
                     strItemName = Path.GetFileName(strItemName)
                 Else

@@ -80,10 +80,10 @@ Partial Public Class BuiltinReports
         strFilesCount = String.Empty
         StrFolderOwner = String.Empty
         Try
-            StrShareName = GetShareFolderNameFromUNCPath(strRootFolderPath)
+            StrShareName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             StrShareName = Path.GetFileName(StrShareName)
-            If String.Equals(strRootFolderPath, strFolderPath) Then
-                strShareFolderPath = strRootFolderPath
+            If String.Equals(strShareUNCPath, strFolderPath) Then
+                strShareFolderPath = strShareUNCPath
                 StrTargeShareName = GetShareFolderNameFromUNCPath(strFolderPath)
                 StrTargeShareName = Path.GetFileName(StrTargeShareName)
             Else
@@ -102,7 +102,7 @@ Partial Public Class BuiltinReports
             ' to MainTable. When it returns True and identical permissions are hidden, nothing is
             ' recorded for this folder.
             If Not DirExists(strFolderPath) Then
-                If AddStoreNestedGroupMemberDetailsToTable(MainTable, StrServerName, StrShareName, StrTargeShareName, strFolderPath, StrFolderOwner, "", "", False) Then
+                If StoreFolderProperties(MainTable, StrServerName, StrShareName, StrTargeShareName, strFolderPath, StrFolderOwner, "", "", False) Then
                     GetProcessUserAndGroupsFromAceListWithNestedGroupMembers(StrShareName, StrTargeShareName, strFolderPath, StrServerName, StrFolderOwner, StrDomainName)
                 End If
             ElseIf blnHideIdenticalPerm = False Then
@@ -111,8 +111,8 @@ Partial Public Class BuiltinReports
                 strFolderType = SAME_AS_PARENT
                 strSubpathStr = SAME_AS_PARENT
                 strAccesssummary = YES
-                AddStoreNestedGroupMemberDetailsToTable(MainTable, StrServerName, StrShareName, StrTargeShareName, strFolderPath, StrFolderOwner, "", strSubpathStr, False)
-                AddStorePermissionsToTable(MtFKiZ, StrServerName, StrShareName, StrTargeShareName, strFolderPath, strSubpathStr, strFolderType, strAccesssummary, strTotalSubfolderCount, strFilesCount, "", "", "", False)
+                StoreFolderProperties(MainTable, StrServerName, StrShareName, StrTargeShareName, strFolderPath, StrFolderOwner, "", strSubpathStr, False)
+                StoreFolderSecurity(MtFKiZ, StrServerName, StrShareName, StrTargeShareName, strFolderPath, strSubpathStr, strFolderType, strAccesssummary, strTotalSubfolderCount, strFilesCount, "", "", "", False)
             End If
         Catch ex As Exception
             ' ErrorMessage is filled only when Err.Number is nonzero. Error rows are added only in
@@ -148,8 +148,8 @@ Partial Public Class BuiltinReports
                 End If
                 ' The final True argument marks these as error rows. The owner may still be empty
                 ' if the failure came before the owner lookup.
-                AddStoreNestedGroupMemberDetailsToTable(MainTable, StrServerName, StrShareName & " <" & ErrorMessage & "> ", StrTargeShareName & " <" & ErrorMessage & "> ", strFolderPath & " <" & ErrorMessage & "> ", StrFolderOwner, "", strSubpathStr, True)
-                AddStorePermissionsToTable(MtFKiZ, StrServerName, StrShareName & " <" & ErrorMessage & "> ", StrTargeShareName & " <" & ErrorMessage & "> ", strFolderPath & " <" & ErrorMessage & "> ", strSubpathStr, strFolderType, strAccesssummary, strTotalSubfolderCount, strFilesCount, "", "", "", True)
+                StoreFolderProperties(MainTable, StrServerName, StrShareName & " <" & ErrorMessage & "> ", StrTargeShareName & " <" & ErrorMessage & "> ", strFolderPath & " <" & ErrorMessage & "> ", StrFolderOwner, "", strSubpathStr, True)
+                StoreFolderSecurity(MtFKiZ, StrServerName, StrShareName & " <" & ErrorMessage & "> ", StrTargeShareName & " <" & ErrorMessage & "> ", strFolderPath & " <" & ErrorMessage & "> ", strSubpathStr, strFolderType, strAccesssummary, strTotalSubfolderCount, strFilesCount, "", "", "", True)
             End If
         Finally
             ' The Finally block clears only the references. It does not undo rows that were
@@ -268,7 +268,7 @@ Partial Public Class BuiltinReports
             Else
                 acl = dirsecurity.GetAccessRules(True, True, GetType(SecurityIdentifier))
             End If
-            strShareFolderName = GetShareFolderNameFromUNCPath(strRootFolderPath)
+            strShareFolderName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strShareFolderName = Path.GetFileName(strShareFolderName)
             For Each ace In acl
                 ProcessFileSecurityDetailsForNestedGroupMembers(ace, strShareName, strTargetShareName, folderName, StrServerName, StrFolderOwner, StrDomainName)

@@ -13,7 +13,7 @@ Partial Public Class BuiltinReports
     Dim strCurrentTrusteName As String
     Dim strCurrentTrusteDomainName As String
     Dim blnStopExecution As Boolean
-    Dim mstrShareFolder As String
+    Dim strShareUNCPath As String
     Dim mstrTableName1 As String
     Dim mstrTableName2 As String
     Dim txtStopStatus As TextBox
@@ -367,7 +367,7 @@ Partial Public Class BuiltinReports
         blnGetADGroup = False
 
         Try
-            mstrShareFolder = strSecuredFolderpath
+            strShareUNCPath = strSecuredFolderpath
             If Not String.IsNullOrEmpty(AssignedDomainName) Then
                 If String.Equals(strEnvironment, AssignedDomainName, StringComparison.InvariantCultureIgnoreCase) Then
                     blnGetADGroup = True
@@ -388,19 +388,19 @@ Partial Public Class BuiltinReports
                 End If
             End If
 
-            UpdateScanProgress(mstrShareFolder, mstrShareFolder, "", False, False)
-            GetFolderObjectPermissionsForExplicitPermissions(strHostName, mstrShareFolder, blnHideIdenticalPermissons, strEnvironment)
+            UpdateScanProgress(strShareUNCPath, strShareUNCPath, "", False, False)
+            GetFolderObjectPermissionsForExplicitPermissions(strHostName, strShareUNCPath, blnHideIdenticalPermissons, strEnvironment)
 
             If IncludeFile Then
                 If blnSubFolder And lngShareFolderlevel = 0 And Not IncludeLeaf Then
-                    TraverseDirectoryWithFileForVulnerabilities(blnSubFolder, mstrShareFolder, pathArray)
+                    TraverseDirectoryWithFileForVulnerabilities(blnSubFolder, strShareUNCPath, pathArray)
                     For Each varpath1 As String In pathArray
                         If txtStopStatus IsNot Nothing AndAlso Not String.IsNullOrEmpty(txtStopStatus.Text.Trim()) Then
                             blnStopExecution = True
                             Exit Sub
                         End If
-                        UpdateScanProgress(mstrShareFolder, varpath1, "", False, False)
-                        If Not String.Equals(varpath1, mstrShareFolder) Then
+                        UpdateScanProgress(strShareUNCPath, varpath1, "", False, False)
+                        If Not String.Equals(varpath1, strShareUNCPath) Then
                             GetFolderObjectPermissionsForExplicitPermissions(strHostName, varpath1, blnHideIdenticalPermissons, strEnvironment)
                         End If
                     Next
@@ -419,21 +419,21 @@ Partial Public Class BuiltinReports
                             blnStopExecution = True
                             Exit Sub
                         End If
-                        UpdateScanProgress(mstrShareFolder, varpath1, "", False, False)
-                        If Not String.Equals(varpath1, mstrShareFolder) Then
+                        UpdateScanProgress(strShareUNCPath, varpath1, "", False, False)
+                        If Not String.Equals(varpath1, strShareUNCPath) Then
                             GetFolderObjectPermissionsForExplicitPermissions(strHostName, varpath1, blnHideIdenticalPermissons, strEnvironment)
                         End If
                     Next
                 End If
             ElseIf blnSubFolder And lngShareFolderlevel = 0 And Not IncludeLeaf Then
-                TraverseDirectoryForVulnerabilities(blnSubFolder, mstrShareFolder, pathArray)
+                TraverseDirectoryForVulnerabilities(blnSubFolder, strShareUNCPath, pathArray)
                 For Each varpath1 As String In pathArray
                     If txtStopStatus IsNot Nothing AndAlso Not String.IsNullOrEmpty(txtStopStatus.Text.Trim()) Then
                         blnStopExecution = True
                         Exit Sub
                     End If
-                    UpdateScanProgress(mstrShareFolder, varpath1, "", False, False)
-                    If Not String.Equals(varpath1, mstrShareFolder) Then
+                    UpdateScanProgress(strShareUNCPath, varpath1, "", False, False)
+                    If Not String.Equals(varpath1, strShareUNCPath) Then
                         GetFolderObjectPermissionsForExplicitPermissions(strHostName, varpath1, blnHideIdenticalPermissons, strEnvironment)
                     End If
                 Next
@@ -452,8 +452,8 @@ Partial Public Class BuiltinReports
                         blnStopExecution = True
                         Exit Sub
                     End If
-                    UpdateScanProgress(mstrShareFolder, varpath1, "", False, False)
-                    If Not String.Equals(varpath1, mstrShareFolder) Then
+                    UpdateScanProgress(strShareUNCPath, varpath1, "", False, False)
+                    If Not String.Equals(varpath1, strShareUNCPath) Then
                         GetFolderObjectPermissionsForExplicitPermissions(strHostName, varpath1, blnHideIdenticalPermissons, strEnvironment)
                     End If
                 Next
@@ -493,12 +493,12 @@ Partial Public Class BuiltinReports
         Dim strErrorDetails As String = String.Empty
         Dim strDirEnvironment As String = String.Empty
         Try
-            strTrimDirFolderName = GetShareFolderNameFromUNCPath(mstrShareFolder)
+            strTrimDirFolderName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strTrimDirFolderName = System.IO.Path.GetFileName(strTrimDirFolderName)
 
 
-            If String.Equals(mstrShareFolder, strCurrentFolder) Then
-                strTrimDirFolderPath = mstrShareFolder
+            If String.Equals(strShareUNCPath, strCurrentFolder) Then
+                strTrimDirFolderPath = strShareUNCPath
                 strDirFolderName = GetShareFolderNameFromUNCPath(strCurrentFolder)
                 strDirFolderName = System.IO.Path.GetFileName(strDirFolderName)
             Else
@@ -530,7 +530,7 @@ Partial Public Class BuiltinReports
             End If
 
 
-            If SaveFolderSecurityDetails(MainTable, strHostName, strTrimDirFolderName, strDirFolderName, strCurrentFolder, strDirEnvironment, "", "", False) Then
+            If StoreFolderProperties(MainTable, strHostName, strTrimDirFolderName, strDirFolderName, strCurrentFolder, strDirEnvironment, "", "", False) Then
                 CollectSOXPermissionDetails(strTrimDirFolderName, strDirFolderName, strCurrentFolder, strHostName, strDirEnvironment, strEnvironment)
             End If
             Exit Sub
@@ -559,7 +559,7 @@ Partial Public Class BuiltinReports
                             strCurrentFolder = strCurrentFolder.Substring(0, 170)
                         End If
                     End If
-                    SaveFolderSecurityDetails(MainTable, strHostName, strTrimDirFolderName & " <" & strErrorDesc & "> ", strDirFolderName & " <" & strErrorDesc & "> ", strCurrentFolder & " <" & strErrorDesc & "> ", strDirEnvironment, "", strAccountName, True)
+                    StoreFolderProperties(MainTable, strHostName, strTrimDirFolderName & " <" & strErrorDesc & "> ", strDirFolderName & " <" & strErrorDesc & "> ", strCurrentFolder & " <" & strErrorDesc & "> ", strDirEnvironment, "", strAccountName, True)
 
                     SaveSOXPermissionDetails(mstrTableName2, strHostName, strTrimDirFolderName & " <" & strErrorDesc & "> ", strDirFolderName & " <" & strErrorDesc & "> ", strCurrentFolder & " <" & strErrorDesc & "> ", strAccountName, strobjectManagerDN, strManagerUserDn, strGetGroupManger, strErrorDetails, "", "", "", "", "", "", "", True, "")
                 End If

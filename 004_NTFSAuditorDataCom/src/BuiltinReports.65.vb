@@ -135,7 +135,7 @@ Partial Public Class BuiltinReports
             End If
             ' The per-ACE detail rows are written only when the ACE list call returns True for
             ' this folder.
-            If VulnerabilitiesACEListForBrokenInheritance(MainTable, strFilePath, strShareFolderName, strShareName, strSubFolderPath, str, "", "", False) Then
+            If StoreFolderProperties(MainTable, strFilePath, strShareFolderName, strShareName, strSubFolderPath, str, "", "", False) Then
                 VulnerabilitiesListForBrokenInheritance(strShareFolderName, strShareName, strSubFolderPath, strFilePath, str, declareDomain)
             End If
 
@@ -170,7 +170,7 @@ Partial Public Class BuiltinReports
 
                 ' In error rows each name gets the message appended as " <message> ". The last
                 ' argument True marks the row as an error row.
-                VulnerabilitiesACEListForBrokenInheritance(MainTable, strFilePath, strShareFolderName & " " & "<" & strErrorMessage & ">" & " ", strShareName & " " & "<" & strErrorMessage & ">" & " ", strSubFolderPath & " " & "<" & strErrorMessage & ">" & " ", str, "", PerType, True)
+                StoreFolderProperties(MainTable, strFilePath, strShareFolderName & " " & "<" & strErrorMessage & ">" & " ", strShareName & " " & "<" & strErrorMessage & ">" & " ", strSubFolderPath & " " & "<" & strErrorMessage & ">" & " ", str, "", PerType, True)
                 VulnerabilitiesListMainFolderForBrokenInheritance(strMainTableName, strFilePath, strShareFolderName & " " & "<" & strErrorMessage & ">" & " ", strShareName & " " & "<" & strErrorMessage & ">" & " ", strSubFolderPath & " " & "<" & strErrorMessage & ">" & " ", PerType, strACEPermission, strIsInherited, strApplyTo, strACEType, "", "", "", "", "", "", strSitePath, True, "")
             End If
         Finally

@@ -25,15 +25,15 @@ Partial Public Class BuiltinReports
         strScannedFolders = String.Empty
 
         Try
-            ' The folder column is always the share folder of strSourcePath, the scan root. Every
+            ' The folder column is always the share folder of strShareUNCPath, the scan root. Every
             ' row for one share therefore carries the same folder name.
-            strVulnerabilitiesFolder = GetShareFolderNameFromUNCPath(strSourcePath)
+            strVulnerabilitiesFolder = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strVulnerabilitiesFolder = System.IO.Path.GetFileName(strVulnerabilitiesFolder)
 
             GetRemainingPath(strFolderPath, strScannedFolders)
 
-            If String.Equals(strSourcePath, strFolderPath) Then
-                strVulnerabilitiesSharePath = strSourcePath
+            If String.Equals(strShareUNCPath, strFolderPath) Then
+                strVulnerabilitiesSharePath = strShareUNCPath
                 strVulnerabilitiesServerPath = GetShareFolderNameFromUNCPath(strFolderPath)
                 strVulnerabilitiesServerPath = System.IO.Path.GetFileName(strVulnerabilitiesServerPath)
             Else
@@ -67,7 +67,7 @@ Partial Public Class BuiltinReports
                 WriteToStatusFile(Me.ValidatorInfo, strFolderPath)
             End If
             ' Access rows are written only when the main-table row was accepted.
-            If WriteToReportMainTable(Me.MainTable, strServerName, strVulnerabilitiesFolder, strVulnerabilitiesServerPath, strFolderPath, strDomainController, "", "", False) = True Then
+            If StoreFolderProperties(Me.MainTable, strServerName, strVulnerabilitiesFolder, strVulnerabilitiesServerPath, strFolderPath, strDomainController, "", "", False) = True Then
                 GetObjectFolderPermissionsForOrphaned(strVulnerabilitiesFolder, strVulnerabilitiesServerPath, strFolderPath, strServerName, strDomainController, strDomainName)
             End If
 
@@ -103,7 +103,7 @@ Partial Public Class BuiltinReports
                     End If
                     ' The same message is appended to the folder, server path and path columns.
                     ' The final True marks both rows as error rows.
-                    WriteToReportMainTable(Me.MainTable, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strDomainController, "", strTrustee, True)
+                    StoreFolderProperties(Me.MainTable, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strDomainController, "", strTrustee, True)
                     WriteToReportSubTable(MtFKiZ, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strTrustee, strAccessRights, strIsInherited, strApplyTo, strAccountType,
                                                   "", "", "", "", "", "",
                                                   strScannedFolders, True, "")
@@ -180,7 +180,7 @@ Partial Public Class BuiltinReports
             GetRemainingPath(strPathName, strReportFolderPath)
 
             colFolderPermissionList = objDirectorySecurity.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
-            strVulnerabilitiesFolder = GetShareFolderNameFromUNCPath(strSourcePath)
+            strVulnerabilitiesFolder = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strVulnerabilitiesFolder = System.IO.Path.GetFileName(strVulnerabilitiesFolder)
             For Each objFileSystemAccessRule As FileSystemAccessRule In colFolderPermissionList
 
@@ -280,7 +280,7 @@ Partial Public Class BuiltinReports
                         Next
                     End If
                     ' The server column comes from AssignedServerName, taken from this path at the
-                    ' top of the method. The folder column comes from strSourcePath, not from
+                    ' top of the method. The folder column comes from strShareUNCPath, not from
                     ' strFolderName.
                     WriteToReportSubTable(MtFKiZ, AssignedServerName,
                                                       strVulnerabilitiesFolder,
@@ -672,13 +672,13 @@ Skip_dir:
         strScannedFolders = String.Empty
 
         Try
-            strVulnerabilitiesFolder = GetShareFolderNameFromUNCPath(strSourcePath)
+            strVulnerabilitiesFolder = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strVulnerabilitiesFolder = System.IO.Path.GetFileName(strVulnerabilitiesFolder)
 
             GetRemainingPath(strFolderPath, strScannedFolders)
 
-            If String.Equals(strSourcePath, strFolderPath) Then
-                strVulnerabilitiesSharePath = strSourcePath
+            If String.Equals(strShareUNCPath, strFolderPath) Then
+                strVulnerabilitiesSharePath = strShareUNCPath
                 strVulnerabilitiesServerPath = GetShareFolderNameFromUNCPath(strFolderPath)
                 strVulnerabilitiesServerPath = System.IO.Path.GetFileName(strVulnerabilitiesServerPath)
             Else
@@ -707,7 +707,7 @@ Skip_dir:
                 Me.ValidatorInfo.OpenStream.WriteLine(strFolderPath)
                 WriteToStatusFile(Me.ValidatorInfo, strFolderPath)
             End If
-            If WriteToReportMainTable(Me.MainTable, strServerName, strVulnerabilitiesFolder, strVulnerabilitiesServerPath, strFolderPath, strDomainController, "", "", False) = True Then
+            If StoreFolderProperties(Me.MainTable, strServerName, strVulnerabilitiesFolder, strVulnerabilitiesServerPath, strFolderPath, strDomainController, "", "", False) = True Then
                 GetObjectFolderPermissionsForDisableAccount(strVulnerabilitiesFolder, strVulnerabilitiesServerPath, strFolderPath, strServerName, strDomainController, strDomainName)
             End If
 
@@ -736,7 +736,7 @@ Skip_dir:
                             strFolderPath = strFolderPath.Substring(0, 170)
                         End If
                     End If
-                    WriteToReportMainTable(Me.MainTable, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strDomainController, "", strTrustee, True)
+                    StoreFolderProperties(Me.MainTable, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strDomainController, "", strTrustee, True)
                     WriteToReportSubTable(MtFKiZ, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strTrustee, strAccessRights, strIsInherited, strApplyTo, strAccountType,
                                                   "", "", "", "", "", "",
                                                   strScannedFolders, True, "")

@@ -75,7 +75,7 @@ Partial Public Class BuiltinReports
             ' Rules come back keyed by SecurityIdentifier, and each one is turned into an account
             ' name and type by iw inside the loop.
             acRules = aclObjectSecurity.GetAccessRules(True, True, GetType(Security.Principal.SecurityIdentifier))
-            strShareFolderName = GetShareFolderNameFromUNCPath(bjj)
+            strShareFolderName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strShareFolderName = Path.GetFileName(strShareFolderName)
             For Each subAcRule In acRules
                 iw(subAcRule.IdentityReference, strServerName, strAccountName, strObjectType, "")
@@ -419,11 +419,11 @@ Partial Public Class BuiltinReports
         Dim strGroupAccountInfo As String = String.Empty
         Dim ErrorInformation As String = String.Empty
         Try
-            strShareName = GetShareFolderNameFromUNCPath(bjj)
+            strShareName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strShareName = Path.GetFileName(strShareName)
             jo(strFolderpath, strFileSystemType)
-            If String.Equals(bjj, strFolderpath) Then
-                strSharefoldername = bjj
+            If String.Equals(strShareUNCPath, strFolderpath) Then
+                strSharefoldername = strShareUNCPath
                 strUserWithDomain = GetShareFolderNameFromUNCPath(strFolderpath)
                 strUserWithDomain = Path.GetFileName(strUserWithDomain)
             Else
@@ -455,7 +455,7 @@ Partial Public Class BuiltinReports
             End If
 
             'Fills the database
-            If SfZNmZ(MainTable, strServerName, strShareName, strUserWithDomain, strFolderpath, strFolderacRules, "", "", False) Then
+            If StoreFolderProperties(MainTable, strServerName, strShareName, strUserWithDomain, strFolderpath, strFolderacRules, "", "", False) Then
 
                 ' Only runs when the MainTable write returns True.
                 ns(strShareName, strUserWithDomain, strFolderpath, strServerName, strFolderacRules, strDomainName)
@@ -494,7 +494,7 @@ Partial Public Class BuiltinReports
                     ' The error row goes to both tables, with the message appended to each text
                     ' column. The final True differs from the normal MainTable write, which passes
                     ' False.
-                    SfZNmZ(MainTable, strServerName, strShareName & " <" & ErrorInformation & "> ", strUserWithDomain & " <" & ErrorInformation & "> ", strFolderpath & " <" & ErrorInformation & "> ", strFolderacRules, "", strGroupAccountInfo, True)
+                    StoreFolderProperties(MainTable, strServerName, strShareName & " <" & ErrorInformation & "> ", strUserWithDomain & " <" & ErrorInformation & "> ", strFolderpath & " <" & ErrorInformation & "> ", strFolderacRules, "", strGroupAccountInfo, True)
                     ni(MtFKiZ, strServerName, strShareName & " <" & ErrorInformation & "> ", strUserWithDomain & " <" & ErrorInformation & "> ", strFolderpath & " <" & ErrorInformation & "> ", strGroupAccountInfo, strUserType, strUserGroups, strApplyTo, strObjectType,
                          "", "", "", "", "", "", strFileSystemType, True, "")
                 End If

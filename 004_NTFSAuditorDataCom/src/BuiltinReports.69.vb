@@ -92,7 +92,7 @@ Partial Public Class BuiltinReports
                 Me.WriteToStatusFile(ValidatorInfo, strValidatePath)
             End If
             ' Deny details are gathered only when the folder row was inserted.
-            If InsertDenyAccess(MainTable, strStartPath, strshareName, strsharedfolder, strValidatePath, strExecutableFileStatus, "", "", False) Then
+            If StoreFolderProperties(MainTable, strStartPath, strshareName, strsharedfolder, strValidatePath, strExecutableFileStatus, "", "", False) Then
                 GetDenyAccessSidDetails(strshareName, strsharedfolder, strValidatePath, strStartPath, strExecutableFileStatus, strDomainName)
             End If
             Exit Sub
@@ -129,7 +129,7 @@ Partial Public Class BuiltinReports
                         End If
                     End If
 
-                    InsertDenyAccess(MainTable, strStartPath, strshareName & " <" & ExceptionMessage & "> ", strsharedfolder & " <" & ExceptionMessage & "> ", strValidatePath & " <" & ExceptionMessage & "> ", strExecutableFileStatus, "", strAccountName, True)
+                    StoreFolderProperties(MainTable, strStartPath, strshareName & " <" & ExceptionMessage & "> ", strsharedfolder & " <" & ExceptionMessage & "> ", strValidatePath & " <" & ExceptionMessage & "> ", strExecutableFileStatus, "", strAccountName, True)
 
                     InsertDenyAccessInSummary(strMyTargetTable2, strStartPath, strshareName & " <" & ExceptionMessage & "> ", strsharedfolder & " <" & ExceptionMessage & "> ", strValidatePath & " <" & ExceptionMessage & "> ", strAccountName, strObjectType, strAccountStatus, strAccountDomain, strPermission, "", "", "", "", "", "", strFileAuditStatus, True, "")
                 End If

@@ -68,6 +68,7 @@ Partial Public Class BuiltinReports
 
             For intIndex = 0 To varShareFoldersList.Length - 1
                 strSharePath = varShareFoldersList(intIndex)
+                strShareUNCPath = strSharePath
                 blnEnumLevel = varEnumShareFolderslevel(intIndex)
                 blnSubFolderLevel = varSubFolderlevelList(intIndex)
                 ' PNstQb receives the counters for every share before that share is processed.
@@ -272,11 +273,11 @@ Partial Public Class BuiltinReports
                                     GroupName = memberItem.Members
                                     GroupType = memberItem.Type
                                     SubGroup = memberItem.SubGroup
-                                    HvlfW(oledbConn, sqlConn, MtFKiZ, memberInfo.ServerName, memberInfo.strShareName, memberInfo.strFolderName, memberInfo.strFolderPath, memberInfo.strSidValue, memberInfo.strPermission, "", "", memberInfo.strAccessType, GroupName, GroupType, SubGroup, False, "", memberInfo.strAccountType)
+                                    StoreFolderSecurity(oledbConn, sqlConn, MtFKiZ, memberInfo.ServerName, memberInfo.strShareName, memberInfo.strFolderName, memberInfo.strFolderPath, memberInfo.strSidValue, memberInfo.strPermission, "", "", memberInfo.strAccessType, GroupName, GroupType, SubGroup, False, "", memberInfo.strAccountType)
 
                                 Next
                             Else
-                                HvlfW(oledbConn, sqlConn, MtFKiZ, memberInfo.ServerName, memberInfo.strShareName, memberInfo.strFolderName, memberInfo.strFolderPath, memberInfo.strSidValue, memberInfo.strPermission, "", "", memberInfo.strAccessType, "", "", "", False, "", memberInfo.strAccountType)
+                                StoreFolderSecurity(oledbConn, sqlConn, MtFKiZ, memberInfo.ServerName, memberInfo.strShareName, memberInfo.strFolderName, memberInfo.strFolderPath, memberInfo.strSidValue, memberInfo.strPermission, "", "", memberInfo.strAccessType, "", "", "", False, "", memberInfo.strAccountType)
                             End If
 
                         End If
@@ -382,14 +383,14 @@ Partial Public Class BuiltinReports
 
             Try
 
-                strShareFolderName = GetShareFolderNameFromUNCPath(bjj)
+                strShareFolderName = GetShareFolderNameFromUNCPath(strShareUNCPath)
                 strShareFolderName = Path.GetFileName(strShareFolderName)
 
-                ' For bjj itself, the folder name is its last path segment. For deeper folders,
+                ' For strShareUNCPath itself, the folder name is its last path segment. For deeper folders,
                 ' strParentFolder is the path without its last segment, with "\\" put back in
                 ' front.
-                If (String.Equals(bjj, strFolderPath)) Then
-                    strParentFolder = bjj
+                If (String.Equals(strShareUNCPath, strFolderPath)) Then
+                    strParentFolder = strShareUNCPath
                     strFolderName = GetShareFolderNameFromUNCPath(strFolderPath)
                     strFolderName = Path.GetFileName(strFolderName)
                 Else
@@ -422,7 +423,7 @@ Partial Public Class BuiltinReports
                 ' only if iv returns True. When phlDmZ is True and blnHideIdenticalPerms is set,
                 ' the folder gets no row at all.
                 If Not phlDmZ(strFolderPath) Then
-                    If iv(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", "", False) Then
+                    If StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", "", False) Then
                         Call DjqHGZ(strShareFolderName, strFolderName, strFolderPath, strServerName, strPermissionInfo, StrDomainName)
                     End If
                 Else
@@ -440,29 +441,29 @@ Partial Public Class BuiltinReports
                         If (Not String.IsNullOrEmpty(ReportId)) Then
 
                             ' For Report224, rows are written only while iMWy is True. If it is
-                            ' False, GetSelectedAccountsFromDB is run for bjj and the flag is
+                            ' False, GetSelectedAccountsFromDB is run for strShareUNCPath and the flag is
                             ' checked once more. The report id comparison ignores case.
                             If String.Equals(ReportId, "Report224", StringComparison.InvariantCultureIgnoreCase) Then
 
                                 If (iMWy = True) Then
-                                    iv(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
-                                    HvlfW(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
+                                    StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
+                                    StoreFolderSecurity(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
                                 Else
-                                    GetSelectedAccountsFromDB(ReportId, bjj, MainTable, MtFKiZ)
+                                    GetSelectedAccountsFromDB(ReportId, strShareUNCPath, MainTable, MtFKiZ)
                                     If (iMWy = True) Then
-                                        iv(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
-                                        HvlfW(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
+                                        StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
+                                        StoreFolderSecurity(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
 
                                     End If
                                 End If
                             Else
-                                iv(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
-                                HvlfW(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
+                                StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
+                                StoreFolderSecurity(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
                             End If
                         Else
 
-                            iv(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
-                            HvlfW(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
+                            StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
+                            StoreFolderSecurity(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
 
                         End If
 
@@ -511,11 +512,11 @@ Partial Public Class BuiltinReports
 
             Try
 
-                strShareFolderName = GetShareFolderNameFromUNCPath(bjj)
+                strShareFolderName = GetShareFolderNameFromUNCPath(strShareUNCPath)
                 strShareFolderName = Path.GetFileName(strShareFolderName)
 
-                If (String.Equals(bjj, strFolderPath)) Then
-                    strParentFolder = bjj
+                If (String.Equals(strShareUNCPath, strFolderPath)) Then
+                    strParentFolder = strShareUNCPath
                     strFolderName = GetShareFolderNameFromUNCPath(strFolderPath)
                     strFolderName = Path.GetFileName(strFolderName)
                 Else
@@ -540,7 +541,7 @@ Partial Public Class BuiltinReports
                 End If
 
                 If Not phlDmZ(strFolderPath) Then
-                    If iv(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", "", False) Then
+                    If StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", "", False) Then
                         Call DjqHGZ(strShareFolderName, strFolderName, strFolderPath, strServerName, strPermissionInfo, StrDomainName)
                     End If
                 Else
@@ -557,24 +558,24 @@ Partial Public Class BuiltinReports
                             If String.Equals(ReportId, "Report224", StringComparison.InvariantCultureIgnoreCase) Then
 
                                 If (iMWy = True) Then
-                                    iv(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
-                                    HvlfW(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
+                                    StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
+                                    StoreFolderSecurity(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
                                 Else
-                                    GetSelectedAccountsFromDB(ReportId, bjj, MainTable, MtFKiZ)
+                                    GetSelectedAccountsFromDB(ReportId, strShareUNCPath, MainTable, MtFKiZ)
                                     If (iMWy = True) Then
-                                        iv(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
-                                        HvlfW(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
+                                        StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
+                                        StoreFolderSecurity(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
 
                                     End If
                                 End If
                             Else
-                                iv(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
-                                HvlfW(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
+                                StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
+                                StoreFolderSecurity(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
                             End If
                         Else
 
-                            iv(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
-                            HvlfW(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
+                            StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
+                            StoreFolderSecurity(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
 
                         End If
 
@@ -997,11 +998,11 @@ Partial Public Class BuiltinReports
 
             Try
 
-                strShareFolderName = GetShareFolderNameFromUNCPath(bjj)
+                strShareFolderName = GetShareFolderNameFromUNCPath(strShareUNCPath)
                 strShareFolderName = Path.GetFileName(strShareFolderName)
 
-                If (String.Equals(bjj, strFolderPath)) Then
-                    strParentFolder = bjj
+                If (String.Equals(strShareUNCPath, strFolderPath)) Then
+                    strParentFolder = strShareUNCPath
                     strFolderName = GetShareFolderNameFromUNCPath(strFolderPath)
                     strFolderName = Path.GetFileName(strFolderName)
                 Else
@@ -1065,6 +1066,7 @@ Partial Public Class BuiltinReports
 
             For intIndex = 0 To varShareFoldersList.Length - 1
                 strSharePath = varShareFoldersList(intIndex)
+                strShareUNCPath = strSharePath
                 blnEnumLevel = varEnumShareFolderslevel(intIndex)
                 blnSubFolderLevel = varSubFolderlevelList(intIndex)
 
@@ -1244,11 +1246,11 @@ Partial Public Class BuiltinReports
                                     GroupName = memberItem.Members
                                     GroupType = memberItem.Type
                                     SubGroup = memberItem.SubGroup
-                                    jl(oledbConn, sqlConn, MtFKiZ, memberInfo.ServerName, memberInfo.strShareName, memberInfo.strFolderName, memberInfo.strFolderPath, memberInfo.strSidValue, memberInfo.strPermission, "", "", memberInfo.strAccessType, GroupName, GroupType, SubGroup, False, memberInfo.strAccountType)
+                                    StoreFolderSecurity(oledbConn, sqlConn, MtFKiZ, memberInfo.ServerName, memberInfo.strShareName, memberInfo.strFolderName, memberInfo.strFolderPath, memberInfo.strSidValue, memberInfo.strPermission, "", "", memberInfo.strAccessType, GroupName, GroupType, SubGroup, False, memberInfo.strAccountType)
 
                                 Next
                             Else
-                                jl(oledbConn, sqlConn, MtFKiZ, memberInfo.ServerName, memberInfo.strShareName, memberInfo.strFolderName, memberInfo.strFolderPath, memberInfo.strSidValue, memberInfo.strPermission, "", "", memberInfo.strAccessType, "", "", "", False, memberInfo.strAccountType)
+                                StoreFolderSecurity(oledbConn, sqlConn, MtFKiZ, memberInfo.ServerName, memberInfo.strShareName, memberInfo.strFolderName, memberInfo.strFolderPath, memberInfo.strSidValue, memberInfo.strPermission, "", "", memberInfo.strAccessType, "", "", "", False, memberInfo.strAccountType)
                             End If
 
                         End If

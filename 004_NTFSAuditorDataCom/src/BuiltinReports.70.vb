@@ -37,14 +37,14 @@ Partial Public Class BuiltinReports
         strPath = String.Empty
         Dim pstrServerName As String = String.Empty
         Try
-            ' The share name comes from bjj, so it does not change with strFolderPath.
-            pstrShareName = GetShareFolderNameFromUNCPath(bjj)
+            ' The share name comes from strShareUNCPath, so it does not change with strFolderPath.
+            pstrShareName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             pstrShareName = System.IO.Path.GetFileName(pstrShareName)
             jo(strFolderPath, strFolderLevel)
-            ' The share root keeps bjj as its object path. A deeper folder uses the parent of what
+            ' The share root keeps strShareUNCPath as its object path. A deeper folder uses the parent of what
             ' GetShareFolderNameFromUNCPath returns, with \\ in front.
-            If String.Equals(bjj, strFolderPath) Then
-                strObjectPath = bjj
+            If String.Equals(strShareUNCPath, strFolderPath) Then
+                strObjectPath = strShareUNCPath
                 strServer = GetShareFolderNameFromUNCPath(strFolderPath)
                 strServer = System.IO.Path.GetFileName(strServer)
 
@@ -78,7 +78,7 @@ Partial Public Class BuiltinReports
                 WriteToStatusFile(Me.ValidatorInfo, strFolderPath)
             End If
             ' RBpCXZ runs only when SfZNmZ returns True.
-            If SfZNmZ(Me.MainTable, strServerName, pstrShareName, strServer, strFolderPath, strPath, "", "", False) Then
+            If StoreFolderProperties(Me.MainTable, strServerName, pstrShareName, strServer, strFolderPath, strPath, "", "", False) Then
                 RBpCXZ(pstrShareName, strServer, strFolderPath, strServerName, strPath, strDomainName)
             End If
         Catch Ex As Exception
@@ -120,7 +120,7 @@ Partial Public Class BuiltinReports
 
                     ' This is the same call as the success path, but with the error text appended
                     ' and True as the last argument. Its result is not checked.
-                    SfZNmZ(Me.MainTable, strServerName, pstrShareName & " <" & vError & "> ", strServer & " <" & vError & "> ", strFolderPath & " <" & vError & "> ", strPath, "", FileGroup, True)
+                    StoreFolderProperties(Me.MainTable, strServerName, pstrShareName & " <" & vError & "> ", strServer & " <" & vError & "> ", strFolderPath & " <" & vError & "> ", strPath, "", FileGroup, True)
 
                     ' Brackets are required because Of is a reserved word in Visual Basic. MtFKiZ
                     ' holds strTableName2 from VulnerabilitiesSharesForNestedGroupMembers.

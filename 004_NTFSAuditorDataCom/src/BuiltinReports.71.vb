@@ -98,7 +98,7 @@ Partial Public Class BuiltinReports
 
             ' Rules are expanded only when the attribute row reports success; a False return skips
             ' the whole folder without an error row.
-            If GetFolderObjectFileAttributes(MainTable, FileName, ShareFolderName, ErString, FolderName, invString, "", "", False) Then
+            If StoreFolderProperties(MainTable, FileName, ShareFolderName, ErString, FolderName, invString, "", "", False) Then
                 GetFolderNestedGroupParseAndInsertIntoDB(ShareFolderName, ErString, FolderName, FileName, invString, StrDomainName)
 
             End If
@@ -153,7 +153,7 @@ Partial Public Class BuiltinReports
 
                 End If
 
-                GetFolderObjectFileAttributes(MainTable, FileName, ShareFolderName & " <" & exMessage & "> ", ErString & " <" & exMessage & "> ", FolderName & " <" & exMessage & "> ", invString, "", rwstring, True)
+                StoreFolderProperties(MainTable, FileName, ShareFolderName & " <" & exMessage & "> ", ErString & " <" & exMessage & "> ", FolderName & " <" & exMessage & "> ", invString, "", rwstring, True)
 
 
                 GetErrorInsertIntoDB(MtFKiZ, FileName, ShareFolderName & " <" & exMessage & "> ", ErString & " <" & exMessage & "> ", FolderName & " <" & exMessage & "> ", rwstring, inhstring, InheritedFromPath, InheritedFromName, TraversingOrder, "", "", "", FolderPath, True)

@@ -313,7 +313,7 @@ Partial Public Class BuiltinReports
                 WriteToStatusFile(ValidatorInfo, strFolderPath)
             End If
             ' The Everyone entries are logged only when the folder row was stored.
-            If LogShareFolderDetails(MainTable, strServerName, strShareName, strFolderName, strFolderPath, strOwner, "", "", False) Then
+            If StoreFolderProperties(MainTable, strServerName, strShareName, strFolderName, strFolderPath, strOwner, "", "", False) Then
                 VulnerabilitiesACEListForEveryOne(strShareName, strFolderName, strFolderPath, strServerName, strOwner, strDomainName)
             End If
             Return
@@ -345,7 +345,7 @@ Partial Public Class BuiltinReports
                 End If
                 ' The message is appended in angle brackets to the share, folder and path values
                 ' alike, e.g. "Data <Access denied> ".
-                LogFolderErrorDetails(MainTable, strServerName, strShareName & " <" & strErrorMessage & "> ", strFolderName & " <" & strErrorMessage & "> ", strFolderPath & " <" & strErrorMessage & "> ", strOwner, "", strAcaName, True)
+                StoreFolderProperties(MainTable, strServerName, strShareName & " <" & strErrorMessage & "> ", strFolderName & " <" & strErrorMessage & "> ", strFolderPath & " <" & strErrorMessage & "> ", strOwner, "", strAcaName, True)
                 LogVulnerabilityErrorDetails(strMainTable2, strServerName, strShareName & " <" & strErrorMessage & "> ", strFolderName & " <" & strErrorMessage & "> ", strFolderPath & " <" & strErrorMessage & "> ", strAcaName, strAccessType, strInheritedFrom, strApplyTo, strAccountType, "", "", "", "", "", "", True, "")
             End If
             Return

@@ -201,10 +201,10 @@ Partial Public Class BuiltinReports
                                 dyMem = colRecord.Members
                                 dyMemType = colRecord.Type
                                 Subgr = colRecord.SubGroup
-                                StoreFolderObjectDifferentPermissionsFromParentFolder(MtFKiZ, AssignedServerName, ShareFolder, parent, Path, strMemberName, "Full control", "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
+                                [Of](MtFKiZ, AssignedServerName, ShareFolder, parent, Path, strMemberName, "Full control", "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
                             Next
                         Else
-                            StoreFolderObjectDifferentPermissionsFromParentFolder(MtFKiZ, AssignedServerName, ShareFolder, parent, Path, strMemberName, "Full control", "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
+                            [Of](MtFKiZ, AssignedServerName, ShareFolder, parent, Path, strMemberName, "Full control", "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
                         End If
                     Else
                         If ef.Count > 0 Then
@@ -212,10 +212,10 @@ Partial Public Class BuiltinReports
                                 dyMem = colRecord.Members
                                 dyMemType = colRecord.Type
                                 Subgr = colRecord.SubGroup
-                                StoreFolderObjectDifferentPermissionsFromParentFolder(MtFKiZ, AssignedServerName, ShareFolder, parent, Path, strMemberName, strGroup.ToString(), "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
+                                [Of](MtFKiZ, AssignedServerName, ShareFolder, parent, Path, strMemberName, strGroup.ToString(), "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
                             Next
                         Else
-                            StoreFolderObjectDifferentPermissionsFromParentFolder(MtFKiZ, AssignedServerName, ShareFolder, parent, Path, strMemberName, strGroup.ToString(), "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
+                            [Of](MtFKiZ, AssignedServerName, ShareFolder, parent, Path, strMemberName, strGroup.ToString(), "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
                         End If
                     End If
                 End If
@@ -478,11 +478,11 @@ Partial Public Class BuiltinReports
         Dim convertedDenieAces As String = String.Empty
         Dim strNotInHeritedDeniedAces As String = String.Empty
         Try
-            strFolderName = GetShareFolderNameFromUNCPath(bjj)
+            strFolderName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strFolderName = System.IO.Path.GetFileName(strFolderName)
 
-            If String.Equals(bjj, Path) Then
-                strParent = bjj
+            If String.Equals(strShareUNCPath, Path) Then
+                strParent = strShareUNCPath
                 strShareFolder1 = GetShareFolderNameFromUNCPath(Path)
                 strShareFolder1 = System.IO.Path.GetFileName(strShareFolder1)
             Else
@@ -519,7 +519,7 @@ Partial Public Class BuiltinReports
             If ValidateIsItemSkipped(Path) = False Then
                 ' Effective permissions are stored only after the folder row was written
                 ' successfully. Skipped paths get neither.
-                If StoreFolderSecurityForVulnerabilitiesSQL(MainTable, ShareFolder, strFolderName, strShareFolder1, Path, convertedACEs, "", "", False) Then
+                If StoreFolderProperties(MainTable, ShareFolder, strFolderName, strShareFolder1, Path, convertedACEs, "", "", False) Then
                     StoreEffectivePermissionsForThreatSharesandFoldersSQL(strFolderName, strShareFolder1, Path, ShareFolder, convertedACEs, LblDomain)
 
                 End If
@@ -557,7 +557,7 @@ Partial Public Class BuiltinReports
                     End If
 
                 End If
-                StoreFolderSecurityForVulnerabilitiesSQL(MainTable, ShareFolder, strFolderName & " <" & strErrorDescription & "> ", strShareFolder1 & " <" & strErrorDescription & "> ", Path & " <" & strErrorDescription & "> ", convertedACEs, "", strNotInHeritedACEs,
+                StoreFolderProperties(MainTable, ShareFolder, strFolderName & " <" & strErrorDescription & "> ", strShareFolder1 & " <" & strErrorDescription & "> ", Path & " <" & strErrorDescription & "> ", convertedACEs, "", strNotInHeritedACEs,
                                                                 True)
                 ' The folder error row goes to MainTable and the effective-access error row to
                 ' MtFKiZ, the second table name given for this scan.

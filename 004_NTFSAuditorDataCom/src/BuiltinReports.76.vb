@@ -88,10 +88,10 @@ Partial Public Class BuiltinReports
             ' which is what makes the cast to SecurityIdentifier in the loop valid.
             accessRules = folderSecurity.GetAccessRules(True, True, GetType(SecurityIdentifier))
 
-            ' The share name is taken from bjj, not from folderPath. Path.GetFileName keeps
+            ' The share name is taken from strShareUNCPath, not from folderPath. Path.GetFileName keeps
             ' only the text after the last separator, so a value ending in a separator yields
             ' an empty share name.
-            shareName = GetShareFolderNameFromUNCPath(bjj)
+            shareName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             shareName = System.IO.Path.GetFileName(shareName)
 
             For Each accessRule As FileSystemAccessRule In accessRules

@@ -128,7 +128,7 @@ Partial Public Class BuiltinReports
             ' The full ACL breakdown runs only for objects whose permissions differ from their
             ' parent's, and only if the object row was inserted (the call returns True).
             If Not IsPermissionSameAsParent(UNCFilePath) Then
-                If InsertFileSystemObjectDetails(MainTable, ServerName, ShareFolderName, strfilename, strType, UNCFilePath, ownerName, False) Then
+                If StoreFileProperties(MainTable, ServerName, ShareFolderName, strfilename, strType, UNCFilePath, ownerName, False) Then
                     If strType = TYPE_FILE Then
                         SeperateUserAndGroupsFromAceListUsingDictionaryFile(ShareFolderName, strfilename, UNCFilePath, ServerName, StrDomainName)
                     Else
@@ -146,22 +146,22 @@ Partial Public Class BuiltinReports
                     ' always gets the placeholder row.
                     If String.Equals(ReportId, "Report225", StringComparison.InvariantCultureIgnoreCase) Then
                         If iMWy Then
-                            InsertFileSystemObjectDetails(MainTable, ServerName, ShareFolderName, strfilename, strType, UNCFilePath, ownerName, False)
-                            InsertPermissionDetails(MtFKiZ, ServerName, ShareFolderName, strfilename, UNCFilePath, inheritance, accessRules, inheritedFlag, sids, "", "", "", "", False, "")
+                            StoreFileProperties(MainTable, ServerName, ShareFolderName, strfilename, strType, UNCFilePath, ownerName, False)
+                            StoreFolderSecurity(MtFKiZ, ServerName, ShareFolderName, strfilename, UNCFilePath, inheritance, accessRules, inheritedFlag, sids, "", "", "", "", False, "")
                         Else
                             GetSelectedAccountsFromDB(ReportId, TargetDirectoryPath, MainTable, MtFKiZ)
                             If iMWy Then
-                                InsertFileSystemObjectDetails(MainTable, ServerName, ShareFolderName, strfilename, strType, UNCFilePath, ownerName, False)
-                                InsertPermissionDetails(MtFKiZ, ServerName, ShareFolderName, strfilename, UNCFilePath, inheritance, accessRules, inheritedFlag, sids, "", "", "", "", False, "")
+                                StoreFileProperties(MainTable, ServerName, ShareFolderName, strfilename, strType, UNCFilePath, ownerName, False)
+                                StoreFolderSecurity(MtFKiZ, ServerName, ShareFolderName, strfilename, UNCFilePath, inheritance, accessRules, inheritedFlag, sids, "", "", "", "", False, "")
                             End If
                         End If
                     Else
-                        InsertFileSystemObjectDetails(MainTable, ServerName, ShareFolderName, strfilename, strType, UNCFilePath, ownerName, False)
-                        InsertPermissionDetails(MtFKiZ, ServerName, ShareFolderName, strfilename, UNCFilePath, inheritance, accessRules, inheritedFlag, sids, "", "", "", "", False, "")
+                        StoreFileProperties(MainTable, ServerName, ShareFolderName, strfilename, strType, UNCFilePath, ownerName, False)
+                        StoreFolderSecurity(MtFKiZ, ServerName, ShareFolderName, strfilename, UNCFilePath, inheritance, accessRules, inheritedFlag, sids, "", "", "", "", False, "")
                     End If
                 Else
-                    InsertFileSystemObjectDetails(MainTable, ServerName, ShareFolderName, strfilename, strType, UNCFilePath, ownerName, False)
-                    InsertPermissionDetails(MtFKiZ, ServerName, ShareFolderName, strfilename, UNCFilePath, inheritance, accessRules, inheritedFlag, sids, "", "", "", "", False, "")
+                    StoreFileProperties(MainTable, ServerName, ShareFolderName, strfilename, strType, UNCFilePath, ownerName, False)
+                    StoreFolderSecurity(MtFKiZ, ServerName, ShareFolderName, strfilename, UNCFilePath, inheritance, accessRules, inheritedFlag, sids, "", "", "", "", False, "")
                 End If
             End If
 

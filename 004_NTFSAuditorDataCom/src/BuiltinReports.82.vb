@@ -183,7 +183,7 @@ Exit_Try:
 
             End If
 
-            AddEntryIntoTable(MainTable, ServerName, MessageLevel & " <" & ErrorDesc & "> ", Consequences & " <" & ErrorDesc & "> ", sRootFolderPath & " <" & ErrorDesc & "> ", String.Empty, String.Empty, String.Empty, True)
+            StoreFolderProperties(MainTable, ServerName, MessageLevel & " <" & ErrorDesc & "> ", Consequences & " <" & ErrorDesc & "> ", sRootFolderPath & " <" & ErrorDesc & "> ", String.Empty, String.Empty, String.Empty, True)
 
 
             AddExportDirectPermissionDetails(ExportTable, ServerName, MessageLevel & " <" & ErrorDesc & "> ", Consequences & " <" & ErrorDesc & "> ", sRootFolderPath & " <" & ErrorDesc & "> ", String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, True, String.Empty, String.Empty)
@@ -291,7 +291,7 @@ Exit_Try:
                 End If
 
             End If
-            AddEntryIntoTable(MainTable, ServerName, MessageLevel & " <" & ErrorDesc & "> ", Consequences & " <" & ErrorDesc & "> ", sFolderPath & " <" & ErrorDesc & "> ", String.Empty, String.Empty, String.Empty, True)
+            StoreFolderProperties(MainTable, ServerName, MessageLevel & " <" & ErrorDesc & "> ", Consequences & " <" & ErrorDesc & "> ", sFolderPath & " <" & ErrorDesc & "> ", String.Empty, String.Empty, String.Empty, True)
             AddExportDirectPermissionDetails(ExportTable, ServerName, MessageLevel & " <" & ErrorDesc & "> ", Consequences & " <" & ErrorDesc & "> ", sFolderPath & " <" & ErrorDesc & "> ", String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, True, String.Empty, String.Empty)
 
 
@@ -396,7 +396,7 @@ Exit_Try:
                 End If
 
             End If
-            AddEntryIntoTable(MainTable, ServerName, MessageLevel & " <" & ErrorDesc & "> ", Consequences & " <" & ErrorDesc & "> ", sFolderPath & " <" & ErrorDesc & "> ", String.Empty, String.Empty, String.Empty, True)
+            StoreFolderProperties(MainTable, ServerName, MessageLevel & " <" & ErrorDesc & "> ", Consequences & " <" & ErrorDesc & "> ", sFolderPath & " <" & ErrorDesc & "> ", String.Empty, String.Empty, String.Empty, True)
             AddExportDirectPermissionDetails(ExportTable, ServerName, MessageLevel & " <" & ErrorDesc & "> ", Consequences & " <" & ErrorDesc & "> ", sFolderPath & " <" & ErrorDesc & "> ", String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, True, String.Empty, String.Empty)
 
 

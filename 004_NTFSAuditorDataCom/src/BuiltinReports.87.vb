@@ -228,8 +228,8 @@ NextFolder:
                     GetErrorDetailsForSaving(False, ep, FolderPath, strInputFolder, strInputRegistry, strInputFile)
                     ' The exception message is appended as " <message> " to each path field so the
                     ' row shows why it failed.
-                    ybz1y(MainTable, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", TYPE_FILE, FolderPath & " <" & strErrMsg & "> ", "", True)
-                    jl(MtFKiZ, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", FolderPath & " <" & strErrMsg & "> ", "", "", "", "", "", "", "", "", True, "")
+                    StoreFileProperties(MainTable, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", TYPE_FILE, FolderPath & " <" & strErrMsg & "> ", "", True)
+                    StoreFolderSecurity(MtFKiZ, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", FolderPath & " <" & strErrMsg & "> ", "", "", "", "", "", "", "", "", True, "")
                 End If
             End Try
         End If
@@ -333,10 +333,10 @@ NextFolder:
             ' PowerSearch picks which pair of table writers records the failed folder, matching
             ' the ku or dRzdM path taken above.
             If PowerSearch = True Then
-                ybz1y(MainTable, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", TYPE_FOLDER, FolderPath & " <" & strErrMsg & "> ", "", True)
-                jl(MtFKiZ, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", FolderPath & " <" & strErrMsg & "> ", "", "", "", "", "", "", "", "", True, "")
+                StoreFileProperties(MainTable, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", TYPE_FOLDER, FolderPath & " <" & strErrMsg & "> ", "", True)
+                StoreFolderSecurity(MtFKiZ, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", FolderPath & " <" & strErrMsg & "> ", "", "", "", "", "", "", "", "", True, "")
             Else
-                lu(MainTable, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", FolderPath & " <" & strErrMsg & "> ", "", "", "", True)
+                StoreFolderProperties(MainTable, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", FolderPath & " <" & strErrMsg & "> ", "", "", "", True)
                 rjCYM(MtFKiZ, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", FolderPath & " <" & strErrMsg & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
             End If
         End Try

@@ -161,7 +161,7 @@ nextFolder:
             End If
 
 
-            UpdateUIListView(MainTable, _office365Id, errDescription & " " & "<" & errorMessageStr & ">" & " ", errDescriptionWordDoc & " " & "<" & errorMessageStr & ">" & " ", _currentFolderPath & " " & "<" & errorMessageStr & ">" & " ", "", "", "", True)
+            StoreFolderProperties(MainTable, _office365Id, errDescription & " " & "<" & errorMessageStr & ">" & " ", errDescriptionWordDoc & " " & "<" & errorMessageStr & ">" & " ", _currentFolderPath & " " & "<" & errorMessageStr & ">" & " ", "", "", "", True)
             UpdateUIListViewWithStatus(DetailsTable, _office365Id, errDescription & " " & "<" & errorMessageStr & ">" & " ", errDescriptionWordDoc & " " & "<" & errorMessageStr & ">" & " ", _currentFolderPath & " " & "<" & errorMessageStr & ">" & " ", "", "", "", "", "", "", "", "", "", "", "", True, "")
         End Try
 
@@ -302,7 +302,7 @@ nextFolder:
             End If
 
 
-            UpdateUIListView(MainTable, _office365Id, errDescription & " " & "<" & errorMessageStr & ">" & " ", errDescriptionWordDoc & " " & "<" & errorMessageStr & ">" & " ", _currentFolderPath & " " & "<" & errorMessageStr & ">" & " ", "", "", "", True)
+            StoreFolderProperties(MainTable, _office365Id, errDescription & " " & "<" & errorMessageStr & ">" & " ", errDescriptionWordDoc & " " & "<" & errorMessageStr & ">" & " ", _currentFolderPath & " " & "<" & errorMessageStr & ">" & " ", "", "", "", True)
             UpdateUIListViewWithStatus(DetailsTable, _office365Id, errDescription & " " & "<" & errorMessageStr & ">" & " ", errDescriptionWordDoc & " " & "<" & errorMessageStr & ">" & " ", _currentFolderPath & " " & "<" & errorMessageStr & ">" & " ", "", "", "", "", "", "", "", "", "", "", "", True, "")
         End Try
 
@@ -441,7 +441,7 @@ nextFolder:
             End If
 
 
-            UpdateUIListView(MainTable, _office365Id, errDescription & " " & "<" & errorMessageStr & ">" & " ", errDescriptionWordDoc & " " & "<" & errorMessageStr & ">" & " ", _currentFolderPath & " " & "<" & errorMessageStr & ">" & " ", "", "", "", True)
+            StoreFolderProperties(MainTable, _office365Id, errDescription & " " & "<" & errorMessageStr & ">" & " ", errDescriptionWordDoc & " " & "<" & errorMessageStr & ">" & " ", _currentFolderPath & " " & "<" & errorMessageStr & ">" & " ", "", "", "", True)
             UpdateUIListViewWithStatus(DetailsTable, _office365Id, errDescription & " " & "<" & errorMessageStr & ">" & " ", errDescriptionWordDoc & " " & "<" & errorMessageStr & ">" & " ", _currentFolderPath & " " & "<" & errorMessageStr & ">" & " ", "", "", "", "", "", "", "", "", "", "", "", True, "")
         End Try
 

@@ -126,7 +126,7 @@ NextFolder:
 
                 ' Unlike the inner handler, this row is written whether or not IncludeErrorDetails
                 ' is set.
-                Call AddErrorMessage(MainTable, ReportId, ErrorMessage + " <" + ErrorName + "> ", ErrorValue + " <" + ErrorName + "> ", FolderPath + " <" + ErrorName + "> ", "", "", "", True)
+                Call StoreFolderProperties(MainTable, ReportId, ErrorMessage + " <" + ErrorName + "> ", ErrorValue + " <" + ErrorName + "> ", FolderPath + " <" + ErrorName + "> ", "", "", "", True)
                 Call AddReportResultParameters(ResultTable, ReportId, ErrorMessage + " <" + ErrorName + "> ", ErrorValue + " <" + ErrorName + "> ", FolderPath + " <" + ErrorName + "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
             End Try
         End If

@@ -157,7 +157,7 @@ Partial Public Class BuiltinReports
 
                         ' Each row column holds its detail text followed by " <message> ". The
                         ' same three texts also go to the logger table below.
-                        Call AddNewRows(Me.MainTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", True)
+                        Call StoreFolderProperties(Me.MainTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", True)
 
                         Call AddNewLoggerRows(Me.BuiltinReportMultiThreadLoggerTableName, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
@@ -215,7 +215,7 @@ ContinueLabel:
 
                 End If
 
-                Call AddNewRows(Me.MainTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", True)
+                Call StoreFolderProperties(Me.MainTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", True)
                 Call AddNewLoggerRows(Me.BuiltinReportMultiThreadLoggerTableName, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
@@ -351,7 +351,7 @@ ContinueLabel:
 
                         End If
 
-                        Call AddNewRows(Me.MainTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", True)
+                        Call StoreFolderProperties(Me.MainTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", True)
                         Call AddNewLoggerRows(Me.BuiltinReportMultiThreadLoggerTableName, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
                     End If
@@ -403,7 +403,7 @@ ContinueLabel:
 
                 End If
 
-                Call AddNewRows(Me.MainTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", True)
+                Call StoreFolderProperties(Me.MainTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", True)
                 Call AddNewLoggerRows(Me.BuiltinReportMultiThreadLoggerTableName, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
@@ -536,7 +536,7 @@ ContinueLabel:
 
                         End If
 
-                        Call AddNewRows(Me.MainTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", True)
+                        Call StoreFolderProperties(Me.MainTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", True)
                         Call AddNewLoggerRows(Me.BuiltinReportMultiThreadLoggerTableName, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
                     End If
@@ -587,7 +587,7 @@ ContinueLabel:
 
                 End If
 
-                Call AddNewRows(Me.MainTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", True)
+                Call StoreFolderProperties(Me.MainTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", True)
                 Call AddNewLoggerRows(Me.BuiltinReportMultiThreadLoggerTableName, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If

@@ -113,7 +113,7 @@ Partial Public Class BuiltinReports
                                     s1 = s1.Substring(0, 170)
                                 End If
                             End If
-                            AddExceptionRow(MainTable, strServerName, strFullExceptionMessage & " <" & strErrDesc & "> ", strExceptionSourceName & " <" & strErrDesc & "> ", s1 & " <" & strErrDesc & "> ", "", "", "", True)
+                            StoreFolderProperties(MainTable, strServerName, strFullExceptionMessage & " <" & strErrDesc & "> ", strExceptionSourceName & " <" & strErrDesc & "> ", s1 & " <" & strErrDesc & "> ", "", "", "", True)
                             SaveExceptionDetails(DatabaseConnectionString, strServerName, strFullExceptionMessage & " <" & strErrDesc & "> ", strExceptionSourceName & " <" & strErrDesc & "> ", s1 & " <" & strErrDesc & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
                         End If
                     End If
@@ -150,7 +150,7 @@ NextRecord:
                     End If
                 End If
 
-                AddExceptionRow(MainTable, strServerName, strFullExceptionMessage & " <" & strErrorDescription & "> ", strExceptionSourceName & " <" & strErrorDescription & "> ", strFolderPath & " <" & strErrorDescription & "> ", "", "", "", True)
+                StoreFolderProperties(MainTable, strServerName, strFullExceptionMessage & " <" & strErrorDescription & "> ", strExceptionSourceName & " <" & strErrorDescription & "> ", strFolderPath & " <" & strErrorDescription & "> ", "", "", "", True)
                 SaveExceptionDetails(DatabaseConnectionString, strServerName, strFullExceptionMessage & " <" & strErrorDescription & "> ", strExceptionSourceName & " <" & strErrorDescription & "> ", strFolderPath & " <" & strErrorDescription & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
             End If
         End Try
