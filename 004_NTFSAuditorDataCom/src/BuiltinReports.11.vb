@@ -69,7 +69,7 @@ Partial Public Class BuiltinReports
 
                 If (Not String.IsNullOrEmpty(objFile)) Then
                     If fsTfN = False Then
-                        Call il(ep, objFile, "", False, False)
+                        Call ShowDetailedProgressTrack(ep, objFile, "", False, False)
 
                         ' Audit reports go through ji with the domain name; search reports go
                         ' through kv, which takes no domain.
@@ -146,7 +146,7 @@ Partial Public Class BuiltinReports
 
 
                     If fsTfN = False Then
-                        Call il(ep, subdirectory, "", False, False)
+                        Call ShowDetailedProgressTrack(ep, subdirectory, "", False, False)
 
                         If IsSearchReport = False Then
                             Call ji(StrServerName, subdirectory, lbhidesamperm, StrDomainName)
@@ -173,7 +173,7 @@ Partial Public Class BuiltinReports
                                     End If
                                     If (Not String.IsNullOrEmpty(subentry)) Then
                                         If fsTfN = False Then
-                                            Call il(ep, subentry, "", False, False)
+                                            Call ShowDetailedProgressTrack(ep, subentry, "", False, False)
 
                                             If IsSearchReport = False Then
                                                 Call ji(StrServerName, subentry, lbhidesamperm, StrDomainName)

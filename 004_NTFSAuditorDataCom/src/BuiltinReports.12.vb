@@ -507,7 +507,7 @@ Partial Public Class BuiltinReports
         Try
 
             ownerSid = mfDirectorySecurity.GetOwner(GetType(SecurityIdentifier))
-            iGetObjectName(ownerSid, strPath, strAccountName, strpropertyName, "")
+            TranslateAccountSid(ownerSid, strPath, strAccountName, strpropertyName, "")
 
             ' If resolving the name throws, the error is logged and strAccountName is not set to
             ' UNKNOWN_ACCOUNT.
@@ -527,7 +527,7 @@ Partial Public Class BuiltinReports
 
         Try
             ownerSid = mfDirectorySecurity.GetOwner(GetType(SecurityIdentifier))
-            iGetObjectName(ownerSid, strPath, strAccountName, strpropertyName, "")
+            TranslateAccountSid(ownerSid, strPath, strAccountName, strpropertyName, "")
             ' If resolving the name throws, the error is logged and strAccountName is not set to
             ' UNKNOWN_ACCOUNT.
             If String.IsNullOrEmpty(strAccountName) Then

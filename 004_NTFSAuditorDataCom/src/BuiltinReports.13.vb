@@ -69,7 +69,7 @@ Partial Public Class BuiltinReports
         Try
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Dim Query As String
-                GetShareFolderPath(strSubFolderPath, strSharePath, bFullPath)
+                GetLocationPath(strSubFolderPath, strSharePath, bFullPath)
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If bFullPath = True Then
                         ' For Access with full paths, a share path longer than 240 characters is
@@ -136,7 +136,7 @@ Partial Public Class BuiltinReports
         Try
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Dim Query As String
-                GetShareFolderPath(strSubFolderPath, strSharePath, bFullPath)
+                GetLocationPath(strSubFolderPath, strSharePath, bFullPath)
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If bFullPath = True Then
                         If strSharePath.Length > 240 Then
@@ -190,7 +190,7 @@ Partial Public Class BuiltinReports
         Dim strSharePath As String = String.Empty
         SQLCmd = String.Empty
         Try
-            GetShareFolderPath(FolderPath, strSharePath, bFullPath)
+            GetLocationPath(FolderPath, strSharePath, bFullPath)
             If ConnSql.State = ConnectionState.Open Then
                 ' The database and table names are joined into the SQL text, and only the values
                 ' go in as parameters. The names @p0..@p11 match the names that AddTextParameters
@@ -225,7 +225,7 @@ Partial Public Class BuiltinReports
         Try
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Dim strSqlName As String
-                GetShareFolderPath(FolderPath, strSharePath, bFullPath)
+                GetLocationPath(FolderPath, strSharePath, bFullPath)
                 ' The size check and swap must run before the connection opens, so the row goes
                 ' into the database file that DatabaseName names after the swap.
                 If Not IsValidFileSize(CurrentPath(DatabaseName)) Then

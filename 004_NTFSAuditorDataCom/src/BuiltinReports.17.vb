@@ -132,13 +132,13 @@ Partial Public Class BuiltinReports
             '//
             Dim query As String
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.mGlob.backendDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' Only the [SecFolder/FilePath] column gets the shortened path. It is shortened
                 ' when trimming is requested and the path is longer than 240 characters.
                 ' [FullFolderPath] always receives the untrimmed folderPath.
                 GetLocationPath(folderPath, locationPath, trimLongPath)
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.mGlob.backendDatabase.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If (trimLongPath) AndAlso locationPath.Length > 240 AndAlso locationPath.Length > 240 Then
                         locationPath = CreateTrimmedPath(locationPath)
                     End If
@@ -194,10 +194,10 @@ Partial Public Class BuiltinReports
         Try
             Dim query As String
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.mGlob.backendDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GetLocationPath(folderPath, locationPath, trimLongPath)
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.mGlob.backendDatabase.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If (trimLongPath) AndAlso locationPath.Length > 240 AndAlso locationPath.Length > 240 Then
                         locationPath = CreateTrimmedPath(locationPath)
                     End If
@@ -295,13 +295,13 @@ Partial Public Class BuiltinReports
         Dim locationPath As String = String.Empty
         Try
             Dim query As String
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.mGlob.backendDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GetLocationPath(fullPath, locationPath, trimLongPath)
 
                 If Not IsValidFileSize(CurrentPath(DatabaseName)) Then
                     DatabaseName = SwapDatabase(DatabaseName)
                 End If
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.mGlob.backendDatabase.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If (trimLongPath) AndAlso locationPath.Length > 240 AndAlso locationPath.Length > 240 Then
                         locationPath = CreateTrimmedPath(locationPath)
                     End If
@@ -403,7 +403,7 @@ Partial Public Class BuiltinReports
             sbPermissionList = New StringBuilder
             accountName = String.Empty
             accountType = String.Empty
-            GetAccountNameAndType(sidObject, AssignedServerName, accountName, accountType, "")
+            TranslateAccountSid(sidObject, AssignedServerName, accountName, accountType, "")
             ' Permission lists are '#'-separated. A user who is an administrator, or whose name
             ' matches the owner without regard to case, gets "Read Permissions" and "Change
             ' Permissions" added.
@@ -511,7 +511,7 @@ Partial Public Class BuiltinReports
 
             ' Full control is stored as the single value "Full control". Otherwise each permission
             ' is written on its own line as text, a space and CRLF.
-            If Not HasFullControl(permissions) Then
+            If Not IsFullControlPermission(permissions) Then
                 For index = 0 To permissions.Length - 1
                     If Not String.IsNullOrEmpty(permissions(index)) Then
                         If Not String.IsNullOrEmpty(sbPermissionList.ToString) Then
@@ -525,11 +525,11 @@ Partial Public Class BuiltinReports
 
             ' Only the Access and SQL CE 3.5 backends store a row here. The Access path passes
             ' trimLongPath as False, so its paths are never shortened.
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.mGlob.backendDatabase.MSAccess Then
-                If IsPermissionListEmpty(permissions) AndAlso Not EDWS5Z Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                If IsArrayEmpty(permissions) AndAlso Not EDWS5Z Then
                     StoreEffectivePermissionForUserOLEDB(MtFKiZ, AssignedServerName, shareName, folderName, folderPath, accountName, "", "", "", inheritanceType, "", "", "", False, accountStatus)
                 End If
-                If HasFullControl(permissions) Then
+                If IsFullControlPermission(permissions) Then
                     If Not EDWS5Z Then
                         StoreEffectivePermissionForUserOLEDB(MtFKiZ, AssignedServerName, shareName, folderName, folderPath, accountName, "Full control", "", "", inheritanceType, "", "", "", False, accountStatus)
                     End If
@@ -537,10 +537,10 @@ Partial Public Class BuiltinReports
                     StoreEffectivePermissionForUserOLEDB(MtFKiZ, AssignedServerName, shareName, folderName, folderPath, accountName, sbPermissionList.ToString, "", "", inheritanceType, "", "", "", False, accountStatus)
                 End If
             ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.NTFSAuditor_BackEnd_Type.SQLCE35DB Then
-                If IsPermissionListEmpty(permissions) AndAlso Not EDWS5Z Then
+                If IsArrayEmpty(permissions) AndAlso Not EDWS5Z Then
                     StoreEffectivePermissionForUser(MtFKiZ, AssignedServerName, shareName, folderName, folderPath, accountName, "", "", "", accountStatus, inheritanceType, "", "", "", reportedValues)
                 End If
-                If HasFullControl(permissions) Then
+                If IsFullControlPermission(permissions) Then
                     If Not EDWS5Z Then
                         StoreEffectivePermissionForUser(MtFKiZ, AssignedServerName, shareName, folderName, folderPath, accountName, "Full control", "", "", accountStatus, inheritanceType, "", "", "", reportedValues)
                     End If

@@ -100,7 +100,7 @@ Partial Public Class BuiltinReports
 
                 accountAssignedGroup = String.Empty
                 Dim sb As New StringBuilder()
-                GetAccountName(accountSid, AssignedServerName, accountAssignedGroup, accountType, "")
+                TranslateAccountSid(accountSid, AssignedServerName, accountAssignedGroup, accountType, "")
                 effectivePermissionsSubGroup.Clear()
                 strMembers = String.Empty
                 strUserName = String.Empty
@@ -507,7 +507,7 @@ Partial Public Class BuiltinReports
 
                         If Not String.IsNullOrEmpty(assignedAccountSid) Then
                             Dim accountSid As New SecurityIdentifier(assignedAccountSid)
-                            GetAccountName(accountSid, path, permissoionList, accountType, "")
+                            TranslateAccountSid(accountSid, path, permissoionList, accountType, "")
                             If String.Equals(permissoionList, UNKNOWN_ACCOUNT, StringComparison.InvariantCultureIgnoreCase) Then
                                 WriteToLog(Err.Number, "Unable to translate the account" + Space(1) + acttName + Space(1) + "on" + Space(1) + path, "Built-in Reports", "SeperateUserAndGroupsFromAceListUsingDictionaryFolderFile")
                             End If

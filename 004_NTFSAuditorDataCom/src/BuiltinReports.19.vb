@@ -101,7 +101,7 @@ Partial Public Class BuiltinReports
             Dim strAcctFriendlyName As String = String.Empty
             Dim strAcctClassName As String = String.Empty
 
-            GetObjectType(sidd, AssignedServerName, strAcctFriendlyName, strAcctClassName, acctPrincipalName)
+            TranslateAccountSid(sidd, AssignedServerName, strAcctFriendlyName, strAcctClassName, acctPrincipalName)
 
             If strAcctClassName = "User" Then
 
@@ -401,7 +401,7 @@ Partial Public Class BuiltinReports
                 Dim strAcctClassName As String = String.Empty
                 Dim acctPrincipalName As String = String.Empty
 
-                GetObjectType(sid, strtServerName, strAcctFriendlyName, strAcctClassName, acctPrincipalName)
+                TranslateAccountSid(sid, strtServerName, strAcctFriendlyName, strAcctClassName, acctPrincipalName)
 
                 lstoAccountlist.Clear()
 

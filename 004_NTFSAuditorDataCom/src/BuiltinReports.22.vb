@@ -107,7 +107,7 @@ Partial Public Class BuiltinReports
                 ' "Read#Write" the stored text is "Read " & vbNewLine & "Write " & vbNewLine.
                 Permissionsplitter = Split(type, "#")
 
-                If Not HasFullControl(Permissionsplitter) Then
+                If Not IsFullControlPermission(Permissionsplitter) Then
                     For d = 0 To Permissionsplitter.Length - 1
                         If Not String.IsNullOrEmpty(Permissionsplitter(d)) Then
                             If Not String.IsNullOrEmpty(val1.ToString) Then
@@ -125,7 +125,7 @@ Partial Public Class BuiltinReports
 
                 ' When full control is present, the literal "Full control" is stored and the built
                 ' list is not used.
-                If HasFullControl(Permissionsplitter) Then
+                If IsFullControlPermission(Permissionsplitter) Then
                     StoreFolderSecuritySQL(strFolderSecurity, AssignedServerName, SharePath, FolderPath, finalfoldername, groupname, "Full control", "", "", "Explicitly assigned group", "", "", "", False, usersid)
                 Else
                     StoreFolderSecuritySQL(strFolderSecurity, AssignedServerName, SharePath, FolderPath, finalfoldername, groupname, val1.ToString, "", "", "Explicitly assigned group", "", "", "", False, usersid)

@@ -208,7 +208,7 @@ Partial Public Class BuiltinReports
                                         ' Rows from the "$Allow" key are reported with inherited
                                         ' YES and tag "I". Rows from the "$AllowNI" key below use
                                         ' NO and "NI". The Deny case follows the same pattern.
-                                        CallSearchOptionFiltersForPerm(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                        StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                                         blnRecordAdded = True
                                     End If
                                 End If
@@ -223,7 +223,7 @@ Partial Public Class BuiltinReports
                         ' it.
                         If PresentBaseInheritedPermissions.Count > 0 Then
                             If blnRecordAdded = False Then 'FND-02961, 02944, 03016, 02966
-                                CallSearchOptionFiltersForPerm(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                             End If
                         End If
                     End If
@@ -243,7 +243,7 @@ Partial Public Class BuiltinReports
                                 'FND-03091, FND-04658, FND-04702
                                 If blnAllowIAdvancedFound Or blnDenyIAdvancedFound Or (InheritanceMode = 3 And IsExcInherited = True And IsExcExplicit = True) Then
                                     If PresentBaseNotInheritedPermissions.Count > 0 OrElse ListPresentBaseInheritedPermissions.Count > 0 Then 'FND-02961, 02944, 03016, 02966, 02868
-                                        CallSearchOptionFiltersForPerm(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, NO, ItemObejectType, "NI", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                        StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, NO, ItemObejectType, "NI", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                                         blnRecordNIAdded = True
                                     End If
                                 End If
@@ -256,7 +256,7 @@ Partial Public Class BuiltinReports
                         ' Same fallback for the NI pass, guarded by blnRecordNIAdded.
                         If PresentBaseNotInheritedPermissions.Count > 0 Then
                             If blnRecordNIAdded = False Then 'FND-02961, 02944, 03016, 02966
-                                CallSearchOptionFiltersForPerm(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, NO, ItemObejectType, "NI", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, NO, ItemObejectType, "NI", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                             End If
                         End If
                     End If
@@ -270,7 +270,7 @@ Partial Public Class BuiltinReports
                                 'FND-03091, FND-04857
                                 If (blnAllowIAdvancedFound Or blnAllowNIAdvancedFound Or (InheritanceMode = 3 And IsExcInherited = True And IsExcExplicit = True)) Then
                                     If PresentBaseInheritedPermissions.Count > 0 OrElse ListPresentBaseInheritedPermissions.Count > 0 Then 'FND-02961, 02944, 03016, 02966, 02868
-                                        CallSearchOptionFiltersForPerm(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                        StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                                         blnRecordAdded = True
                                     End If
                                 End If
@@ -282,7 +282,7 @@ Partial Public Class BuiltinReports
                     If (blnAllowIAdvancedFound Or blnAllowNIAdvancedFound Or (InheritanceMode = 3 And IsExcInherited = True And IsExcExplicit = True)) Then
                         If PresentBaseInheritedPermissions.Count > 0 Then
                             If blnRecordAdded = False Then 'FND-02961, 02944, 03016, 02966
-                                CallSearchOptionFiltersForPerm(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                             End If
                         End If
                     End If
@@ -299,7 +299,7 @@ Partial Public Class BuiltinReports
                                 'FND-03091, FND-04658, 04702
                                 If blnAllowIAdvancedFound Or blnDenyIAdvancedFound Or (InheritanceMode = 3 And IsExcInherited = True And IsExcExplicit = True) Then
                                     If PresentBaseNotInheritedPermissions.Count > 0 OrElse ListPresentBaseInheritedPermissions.Count > 0 Then 'FND-02961, 02944, 03016, 02966, 02868
-                                        CallSearchOptionFiltersForPerm(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, NO, ItemObejectType, "NI", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                        StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, NO, ItemObejectType, "NI", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                                         blnRecordNIAdded = True
                                     End If
                                 End If
@@ -311,7 +311,7 @@ Partial Public Class BuiltinReports
                     If (blnAllowIAdvancedFound Or blnDenyIAdvancedFound Or (InheritanceMode = 3 And IsExcInherited = True And IsExcExplicit = True)) Then
                         If PresentBaseNotInheritedPermissions.Count > 0 Then
                             If blnRecordNIAdded = False Then 'FND-02961, 02944, 03016, 02966
-                                CallSearchOptionFiltersForPerm(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, NO, ItemObejectType, "NI", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, NO, ItemObejectType, "NI", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                             End If
                         End If
                     End If

@@ -209,7 +209,7 @@ Partial Public Class BuiltinReports
                                 ' never reach this function.
                                 If (advpermsAll Or advpermsThisFolder Or InheritanceMode = InheritanceModeValues.ThisFolderSubfoldersandfiles And ExcInherited And ExcExplicit) Then
                                     If PresentBaseInheritedPermissions.Count > 0 OrElse EqualList.Count > 0 Then
-                                        Call EqualListAndViewReport(Username, strShareName, strShareFolderName, strFolderPath,
+                                        Call StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath,
                                                             strServerName, EqualList, ExtraList, PresentBaseInheritedPermissions,
                                                                     PresentBaseNotInheritedPermissions,
                                                                strCurrentSID, ALLOW_ONLY, YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
@@ -228,7 +228,7 @@ Partial Public Class BuiltinReports
                     If advpermsAll Or advpermsThisFolder Or InheritanceMode = InheritanceModeValues.ThisFolderSubfoldersandfiles And ExcInherited And ExcExplicit Then
                         If PresentBaseInheritedPermissions.Count > 0 Then
                             If Not InhReportitemvisible Then
-                                Call EqualListAndViewReport(Username, strShareName, strShareFolderName, strFolderPath,
+                                Call StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath,
                                                                           strServerName, EqualList, ExtraList, PresentBaseInheritedPermissions,
                                                                           PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                             End If
@@ -252,7 +252,7 @@ Partial Public Class BuiltinReports
                                     ' For the NI row, the basic list checked is
                                     ' PresentBaseNotInheritedPermissions.
                                     If PresentBaseNotInheritedPermissions.Count > 0 OrElse EqualList.Count > 0 Then
-                                        Call EqualListAndViewReport(Username, strShareName, strShareFolderName, strFolderPath,
+                                        Call StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath,
                                                                 strServerName, EqualList, ExtraList, PresentBaseInheritedPermissions,
                                                                 PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                                         NotInhReportitemvisible = True
@@ -264,7 +264,7 @@ Partial Public Class BuiltinReports
                     If advpermsAll Or advpermsSubfoldersandfiles Or InheritanceMode = InheritanceModeValues.ThisFolderSubfoldersandfiles And ExcInherited And ExcExplicit Then
                         If PresentBaseNotInheritedPermissions.Count > 0 Then
                             If Not NotInhReportitemvisible Then
-                                Call EqualListAndViewReport(Username, strShareName,
+                                Call StoreSearchCompactedPermissions(Username, strShareName,
                                                             strShareFolderName, strFolderPath, strServerName, EqualList, ExtraList,
                                                             PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                             End If
@@ -281,7 +281,7 @@ Partial Public Class BuiltinReports
                                                 strCurrentSID, StoredPerms, EqualList, ExtraList)
                                 If advpermsAll Or advpermsThisFolder Or InheritanceMode = InheritanceModeValues.ThisFolderSubfoldersandfiles And ExcInherited And ExcExplicit Then
                                     If PresentBaseInheritedPermissions.Count > 0 OrElse EqualList.Count > 0 Then
-                                        Call EqualListAndViewReport(Username, strShareName, strShareFolderName, strFolderPath,
+                                        Call StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath,
                                                             strServerName, EqualList, ExtraList, PresentBaseInheritedPermissions,
                                                             PresentBaseNotInheritedPermissions,
                                                                strCurrentSID, DENY_ONLY, YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
@@ -294,7 +294,7 @@ Partial Public Class BuiltinReports
                     If advpermsAll Or advpermsThisFolder Or InheritanceMode = InheritanceModeValues.ThisFolderSubfoldersandfiles And ExcInherited And ExcExplicit Then
                         If PresentBaseInheritedPermissions.Count > 0 Then
                             If Not InhReportitemvisible Then
-                                Call EqualListAndViewReport(Username, strShareName, strShareFolderName, strFolderPath,
+                                Call StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath,
                                                                           strServerName, EqualList, ExtraList, PresentBaseInheritedPermissions,
                                                                           PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                             End If
@@ -312,7 +312,7 @@ Partial Public Class BuiltinReports
                                                 strCurrentSID, StoredPerms, EqualList, ExtraList)
                                 If advpermsAll Or advpermsSubfoldersandfiles Or InheritanceMode = InheritanceModeValues.ThisFolderSubfoldersandfiles And ExcInherited And ExcExplicit Then
                                     If PresentBaseNotInheritedPermissions.Count > 0 OrElse EqualList.Count > 0 Then
-                                        Call EqualListAndViewReport(Username, strShareName, strShareFolderName, strFolderPath,
+                                        Call StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath,
                                                                strServerName, EqualList, ExtraList, PresentBaseInheritedPermissions,
                                                                PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                                         NotInhReportitemvisible = True
@@ -324,7 +324,7 @@ Partial Public Class BuiltinReports
                     If advpermsAll Or advpermsSubfoldersandfiles Or InheritanceMode = InheritanceModeValues.ThisFolderSubfoldersandfiles And ExcInherited And ExcExplicit Then
                         If PresentBaseNotInheritedPermissions.Count > 0 Then
                             If Not NotInhReportitemvisible Then
-                                Call EqualListAndViewReport(Username, strShareName, strShareFolderName, strFolderPath,
+                                Call StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath,
                                                             strServerName, EqualList, ExtraList, PresentBaseInheritedPermissions,
                                                                 PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                             End If

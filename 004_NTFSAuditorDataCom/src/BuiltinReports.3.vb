@@ -93,7 +93,7 @@ Partial Public Class BuiltinReports
             Dim strlevel() As String
             Dim objConnectInfo As Object
             ep = strTopFolder
-            Call ShowProgress("", "", "Finding domain controller. Please wait", False, False)
+            Call ShowDetailedProgressTrack("", "", "Finding domain controller. Please wait", False, False)
             ' When XstrDomainName is empty, AssignedDomainName, AssignedDomainController and the
             ' stored credentials keep the values set for an earlier folder.
             If Not String.IsNullOrEmpty(XstrDomainName) Then
@@ -171,7 +171,7 @@ Partial Public Class BuiltinReports
 
 
             End If
-            Call ShowProgress(ep, ep, "", False, False)
+            Call ShowDetailedProgressTrack(ep, ep, "", False, False)
             ' The top folder is always recorded first, whichever subfolder mode applies.
             GetACLofDACFolder(objComputer, ep, blnIdenticalStatus, AssignedDomainName)
             ' Only one mode runs, checked in this order: Upto, Onlyon, After, Leaf. If
@@ -183,7 +183,7 @@ Partial Public Class BuiltinReports
                 If Me.IncludeUpto = True Then
                     FindSubFolderPermissions(strTopFolder, lngSubFolderLevel, strSubFolders)
                     For Each strSubFolder As String In strSubFolders
-                        Call ShowProgress(ep, strSubFolder, "", False, False)
+                        Call ShowDetailedProgressTrack(ep, strSubFolder, "", False, False)
                         ' The top folder was already recorded above. Skipping it here keeps it
                         ' from being written twice.
                         If Not String.Equals(strSubFolder, ep) Then
@@ -193,7 +193,7 @@ Partial Public Class BuiltinReports
                 ElseIf Me.IncludeOnlyon = True Then
                     GetsubfolderonlyonPermissions(strTopFolder, 0, strSubFolders)
                     For Each strSubFolder As String In strSubFolders
-                        Call ShowProgress(ep, strSubFolder, "", False, False)
+                        Call ShowDetailedProgressTrack(ep, strSubFolder, "", False, False)
                         If Not String.Equals(strSubFolder, ep) Then
                             GetACLofDACFolder(objComputer, strSubFolder, blnIdenticalStatus, XstrDomainName)
                         End If
@@ -201,7 +201,7 @@ Partial Public Class BuiltinReports
                 ElseIf Me.IncludeAfter = True Then
                     GetsubfolderAfterPermissions(strTopFolder, 0, strSubFolders)
                     For Each strSubFolder As String In strSubFolders
-                        Call ShowProgress(ep, strSubFolder, "", False, False)
+                        Call ShowDetailedProgressTrack(ep, strSubFolder, "", False, False)
                         If Not String.Equals(strSubFolder, ep) Then
                             GetACLofDACFolder(objComputer, strSubFolder, blnIdenticalStatus, XstrDomainName)
                         End If
@@ -209,7 +209,7 @@ Partial Public Class BuiltinReports
                 ElseIf Me.IncludeLeaf = True Then
                     GetsubfolderleafPermissions(strTopFolder, strSubFolders)
                     For Each strSubFolder As String In strSubFolders
-                        Call ShowProgress(ep, strSubFolder, "", False, False)
+                        Call ShowDetailedProgressTrack(ep, strSubFolder, "", False, False)
                         If Not String.Equals(strSubFolder, ep) Then
                             GetACLofDACFolder(objComputer, strSubFolder, blnIdenticalStatus, XstrDomainName)
                         End If
@@ -253,7 +253,7 @@ Partial Public Class BuiltinReports
             Dim strlevel() As String
             Dim objConnectInfo As Object
             ep = strTopFolder
-            Call ShowProgress(ep, ep, "Finding domain controller.Please wait", False, False)
+            Call ShowDetailedProgressTrack(ep, ep, "Finding domain controller.Please wait", False, False)
             ' Same domain controller lookup and credential reset as in ListSubDACPermissons, with
             ' the same carry-over of earlier values when XstrDomainName is empty.
             If Not String.IsNullOrEmpty(XstrDomainName) Then
@@ -312,7 +312,7 @@ Partial Public Class BuiltinReports
             Else
                 yASZeZ = HasRights("")
             End If
-            Call ShowProgress(ep, ep, "", False, False)
+            Call ShowDetailedProgressTrack(ep, ep, "", False, False)
             GetACLofDACFolder(objComputer, ep, blnIdenticalStatus, AssignedDomainName)
             ' IncludeLeaf is not considered here. With blnListLevel False and a level of 0, only
             ' the top folder is recorded.
@@ -321,7 +321,7 @@ Partial Public Class BuiltinReports
             ElseIf lngSubFolderLevel <> 0 Then
                 FindSubFolderPermissions(strTopFolder, lngSubFolderLevel, strSubFolders)
                 For Each strSubFolder As String In strSubFolders
-                    Call ShowProgress(ep, strSubFolder, "", False, False)
+                    Call ShowDetailedProgressTrack(ep, strSubFolder, "", False, False)
                     ' Skips the top folder, which was recorded just above.
                     If Not String.Equals(strSubFolder, ep) Then
                         GetACLofDACFolder(objComputer, strSubFolder, blnIdenticalStatus, XstrDomainName)

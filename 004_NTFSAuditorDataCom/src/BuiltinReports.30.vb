@@ -149,7 +149,7 @@ Partial Public Class BuiltinReports
 
                     bIsSecurityFound = OpenConnection(cmdIdentifiedPermissions, CurrentPath("PowerSearch.dat"))
 
-                    jp(strFolderPath, strLocalPath, False)
+                    GetLocationPath(strFolderPath, strLocalPath, False)
 
                     If bIsSecurityFound Then
                         strSelectStatement = "SELECT * FROM  [tblFolders-PowerSearch-Security] Where 1=2"
@@ -225,7 +225,7 @@ Partial Public Class BuiltinReports
 
         Try
 
-            jp(strFullFolderPath, strFolderPath1, False)
+            GetLocationPath(strFullFolderPath, strFolderPath1, False)
 
             strSELECTQuery = "SELECT * FROM [" & ADConnectionManager.GetSQLDBName & "]." & "dbo." & strTableName & " Where 1=2"
             If blnHideIdenticalPermissons = False Then

@@ -497,7 +497,7 @@ Partial Public Class BuiltinReports
             ' The rules were read with SecurityIdentifier as the target type, so every
             ' IdentityReference here is a SID and the DirectCast holds even for accounts that
             ' no longer resolve.
-            GetAccountNameAndType(DirectCast(aclRule.IdentityReference, SecurityIdentifier), strTempServerName, strAccountName, strAccountType, strLookupDomain)
+            TranslateAccountSid(DirectCast(aclRule.IdentityReference, SecurityIdentifier), strTempServerName, strAccountName, strAccountType, strLookupDomain)
 
             If strAccountType = "User" Then
                 ' And evaluates every operand, so strLookupDomain must not come back as

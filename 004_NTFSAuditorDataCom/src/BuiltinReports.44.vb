@@ -341,7 +341,7 @@ Partial Public Class BuiltinReports
         Try
             Dim strSQL As String = String.Empty
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-                ConvertPathToTrimmedPath(FO_SharePath, FO_FilePath_converted, showFullPath)
+                GetLocationPath(FO_SharePath, FO_FilePath_converted, showFullPath)
                 If Not IsValidFileSize(CurrentPath(DatabaseName)) Then DatabaseName = SwapDatabase(DatabaseName)
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If showFullPath Then
@@ -374,7 +374,7 @@ Partial Public Class BuiltinReports
         Dim FO_FilePath_converted As String = String.Empty
         Try
             Err.Number = 0
-            ConvertPathToTrimmedPath(FO_SharePath, FO_FilePath_converted, showFullPath)
+            GetLocationPath(FO_SharePath, FO_FilePath_converted, showFullPath)
             SQLQueryString = "SELECT * FROM [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strDatabase & " Where 1=2"
             If OpenSQLConnection(MySQLCn, ADConnectionManager.GetSQLDBName()) Then
                 sSQL = "Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strDatabase & " values (" & Quotes(FO_FilePath) & "," & Quotes(FO_Owner) & "," & Quotes(FO_CreationTime) & "," & Quotes(FO_FilePath_converted) & "," & Quotes(FO_LastModifiedTime) & "," & Quotes(gPubLoginID) & "," & Quotes(FO_SharePath) & ")"
@@ -406,7 +406,7 @@ Partial Public Class BuiltinReports
         Dim FS_FileOrFolderPath_converted As String = String.Empty
         Try
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-                ConvertPathToTrimmedPath(FS_SharePath, FS_FileOrFolderPath_converted, showFullPath)
+                GetLocationPath(FS_SharePath, FS_FileOrFolderPath_converted, showFullPath)
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If showFullPath Then
                         If FS_FileOrFolderPath_converted.Length > 240 Then

@@ -31,7 +31,7 @@ Partial Public Class BuiltinReports
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 'To Store Data in to Database
-                GetFileFolderPath(FolderPath, strFilePath, IsFolder)
+                GetLocationPath(FolderPath, strFilePath, IsFolder)
 
                 ' The size check runs before the insert is queued, so after SwapDatabase the row
                 ' goes to the newly selected file. StoreBasicFileSecurity does no such check and
@@ -80,7 +80,7 @@ Partial Public Class BuiltinReports
         StrSqlQuery = String.Empty
         Try
 
-            GetFileFolderPath(FolderPath, strFilePath, IsFolder)
+            GetLocationPath(FolderPath, strFilePath, IsFolder)
 
             'To Store Data in to Database
             If OpenSQLConnection(sConnection, ADConnectionManager.GetSQLDBName) Then
@@ -145,7 +145,7 @@ Partial Public Class BuiltinReports
 
         Try
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-                GetFileFolderPath(FolderPath, strFilePath, IsFolder)
+                GetLocationPath(FolderPath, strFilePath, IsFolder)
 
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If IsFolder AndAlso strFilePath.Length > 240 AndAlso strFilePath.Length > 240 Then
@@ -192,7 +192,7 @@ Partial Public Class BuiltinReports
         StrSqlQuery = String.Empty
 
         Try
-            GetFileFolderPath(FolderPath, strFilePath, IsFolder)
+            GetLocationPath(FolderPath, strFilePath, IsFolder)
 
             'To check the connection state
             If OpenSQLConnection(sConnection, ADConnectionManager.GetSQLDBName) Then

@@ -85,7 +85,7 @@ Partial Public Class BuiltinReports
                             If (ShowAllow Or ShowAllowSubFolder Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) Then
 
                                 If (PresentBaseInheritedPermissions.Count > 0 OrElse SerachListAdvancedBaseInheritedPerm.Count > 0) Then
-                                    CallListShares(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                    StoreSearchCompactedPermissions(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                                     AllowAdvanceDone = True
                                 End If
                             End If
@@ -96,7 +96,7 @@ Partial Public Class BuiltinReports
                     ' wrote none, and it needs at least one present inherited base permission.
                     ' AllowAdvanceDone keeps the same row from being written twice.
                     If ((ShowAllow Or ShowAllowSubFolder Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) AndAlso PresentBaseInheritedPermissions.Count > 0 AndAlso (AllowAdvanceDone = False)) Then
-                        CallListShares(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                        StoreSearchCompactedPermissions(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                     End If
 
                     ' These are reset before the not-inherited pass, so matches from the inherited
@@ -117,7 +117,7 @@ Partial Public Class BuiltinReports
                             If (ShowAllow Or ShowAllowNI Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) Then
 
                                 If (PresentBaseNotInheritedPermissions.Count > 0 OrElse SerachListAdvancedBaseInheritedPerm.Count > 0) Then
-                                    CallListShares(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                    StoreSearchCompactedPermissions(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                                     AllowNIAdvanceDone = True
                                 End If
                             End If
@@ -128,7 +128,7 @@ Partial Public Class BuiltinReports
                     ' present not-inherited base permission. AllowNIAdvanceDone stops a second
                     ' write.
                     If ((ShowAllow Or ShowAllowNI Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) AndAlso PresentBaseNotInheritedPermissions.Count > 0 AndAlso (AllowNIAdvanceDone = False)) Then
-                        CallListShares(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                        StoreSearchCompactedPermissions(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                     End If
 
                 Case DENY_ONLY
@@ -144,7 +144,7 @@ Partial Public Class BuiltinReports
                             If (ShowAllow Or ShowAllowSubFolder Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) Then
 
                                 If (PresentBaseInheritedPermissions.Count > 0 OrElse SerachListAdvancedBaseInheritedPerm.Count > 0) Then
-                                    CallListShares(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                    StoreSearchCompactedPermissions(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                                     ' The deny pass reuses the allow flags. They are still False
                                     ' here because one call handles only one InheritanceType.
                                     AllowAdvanceDone = True
@@ -158,7 +158,7 @@ Partial Public Class BuiltinReports
                     ' matching advanced entry.
                     If (IsBasic) Then
                         If ((ShowAllow Or ShowAllowSubFolder Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) AndAlso PresentBaseInheritedPermissions.Count > 0 AndAlso (AllowAdvanceDone = False)) Then
-                            CallListShares(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                            StoreSearchCompactedPermissions(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                         End If
                     End If
 
@@ -177,7 +177,7 @@ Partial Public Class BuiltinReports
                             If (ShowAllow Or ShowAllowNI Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) Then
 
                                 If (PresentBaseNotInheritedPermissions.Count > 0 OrElse SerachListAdvancedBaseInheritedPerm.Count > 0) Then
-                                    CallListShares(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                    StoreSearchCompactedPermissions(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                                     AllowNIAdvanceDone = True
                                 End If
                             End If
@@ -186,7 +186,7 @@ Partial Public Class BuiltinReports
 
                     If (IsBasic) Then
                         If ((ShowAllow Or ShowAllowNI Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) AndAlso PresentBaseNotInheritedPermissions.Count > 0 AndAlso (AllowNIAdvanceDone = False)) Then
-                            CallListShares(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                            StoreSearchCompactedPermissions(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                         End If
                     End If
 
@@ -248,7 +248,7 @@ Partial Public Class BuiltinReports
                             If (ShowAllow Or ShowAllowSubFolder Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) Then
 
                                 If (PresentBaseInheritedPermissions.Count > 0 OrElse SerachListAdvancedBaseInheritedPerm.Count > 0) Then
-                                    CallListShares(Username, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                                     AllowAdvanceDone = True
                                 End If
                             End If
@@ -256,7 +256,7 @@ Partial Public Class BuiltinReports
                     End If
 
                     If ((ShowAllow Or ShowAllowSubFolder Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) AndAlso PresentBaseInheritedPermissions.Count > 0 AndAlso (AllowAdvanceDone = False AndAlso AllowAdvanceDone = False)) Then
-                        CallListShares(Username, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                        StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                     End If
 
                     ' These are cleared so the not-inherited allow pass starts from empty search
@@ -276,7 +276,7 @@ Partial Public Class BuiltinReports
                             If (ShowAllow Or ShowAllowNI Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) Then
 
                                 If (PresentBaseNotInheritedPermissions.Count > 0 OrElse SerachListAdvancedBaseInheritedPerm.Count > 0) Then
-                                    CallListShares(Username, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                                     AllowNIAdvanceDone = True
                                 End If
                             End If
@@ -284,7 +284,7 @@ Partial Public Class BuiltinReports
                     End If
 
                     If ((ShowAllow Or ShowAllowNI Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) AndAlso PresentBaseNotInheritedPermissions.Count > 0 AndAlso (AllowNIAdvanceDone = False)) Then
-                        CallListShares(Username, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                        StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                     End If
 
                 Case DENY_ONLY
@@ -298,7 +298,7 @@ Partial Public Class BuiltinReports
                             SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, strAdvancedPermissions, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm)
                             If (ShowAllow Or ShowAllowSubFolder Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) Then
                                 If (PresentBaseInheritedPermissions.Count > 0 OrElse SerachListAdvancedBaseInheritedPerm.Count > 0) Then
-                                    CallListShares(Username, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                                     AllowAdvanceDone = True
                                 End If
                             End If
@@ -308,7 +308,7 @@ Partial Public Class BuiltinReports
                     ' The deny fallback is not gated by IsBasic here, so basic deny rights produce
                     ' a row even when advanced rights are being searched.
                     If ((ShowAllow Or ShowAllowSubFolder Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) AndAlso PresentBaseInheritedPermissions.Count > 0 AndAlso (AllowAdvanceDone = False)) Then
-                        CallListShares(Username, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                        StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                     End If
 
                     ' These are cleared so the not-inherited deny pass starts from empty search
@@ -327,7 +327,7 @@ Partial Public Class BuiltinReports
 
                             If (ShowAllow Or ShowAllowNI Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) Then
                                 If (PresentBaseNotInheritedPermissions.Count > 0 OrElse SerachListAdvancedBaseInheritedPerm.Count > 0) Then
-                                    CallListShares(Username, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                                     AllowNIAdvanceDone = True
                                 End If
                             End If
@@ -335,7 +335,7 @@ Partial Public Class BuiltinReports
                     End If
 
                     If ((ShowAllow Or ShowAllowNI Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) AndAlso PresentBaseNotInheritedPermissions.Count > 0 AndAlso (AllowNIAdvanceDone = False)) Then
-                        CallListShares(Username, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                        StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, SerachListAdvancedBaseInheritedPerm, SerachListAdvancedBaseNotInheritedPerm, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                     End If
 
             End Select

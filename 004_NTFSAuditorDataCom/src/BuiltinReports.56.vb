@@ -63,7 +63,7 @@ Partial Public Class BuiltinReports
             ElseIf lngExpandLevel <> 0 Then
                 CollectLevelFolderPathwithfileForValidation(strFoldersList, lngExpandLevel, excludekeyList, ValidiationStatus)
                 For Each strOuterFolderPath In excludekeyList
-                    GetObjectSid(strSearchSubFolderLevelFilePathOfNTFSSecurity_outerFolder, strOuterFolderPath, "", False, False)
+                    ShowDetailedProgressTrack(strSearchSubFolderLevelFilePathOfNTFSSecurity_outerFolder, strOuterFolderPath, "", False, False)
                     If Not String.Equals(strSearchSubFolderLevelFilePathOfNTFSSecurity_outerFolder, strOuterFolderPath) Then
                         blnAccessDeniedToOuterFolder = False
                         ' The third argument is True for anything that is not an existing file.
@@ -116,7 +116,7 @@ Partial Public Class BuiltinReports
                         ' Cancelling skips each check and the recursion into subfolders, but the
                         ' file and folder listings of the current folder still run.
                         If blnUserSearchCancel = False Then
-                            GetObjectSid(strSearchSubFolderLevelFilePathOfNTFSSecurity_outerFolder, strMainFile, "", False, False)
+                            ShowDetailedProgressTrack(strSearchSubFolderLevelFilePathOfNTFSSecurity_outerFolder, strMainFile, "", False, False)
                             ValidateFolderPathPermissions(strMainFile, ValidationStatus, False)
                         End If
                     End If
@@ -127,7 +127,7 @@ Partial Public Class BuiltinReports
                 For Each strMainFolder In subdirectoryEntries
                     If strMainFolder <> "" Then
                         If blnUserSearchCancel = False Then
-                            GetObjectSid(strSearchSubFolderLevelFilePathOfNTFSSecurity_outerFolder, strMainFolder, "", False, False)
+                            ShowDetailedProgressTrack(strSearchSubFolderLevelFilePathOfNTFSSecurity_outerFolder, strMainFolder, "", False, False)
                             ValidateFolderPathPermissions(strMainFolder, ValidationStatus, True)
                             ' Without full enumeration, only the files directly inside each
                             ' subfolder are checked, one level down. Deeper folders are not
@@ -140,7 +140,7 @@ Partial Public Class BuiltinReports
                                     For Each strEachFile In subfileEntries
                                         If Not String.IsNullOrEmpty(strEachFile) Then
                                             If blnUserSearchCancel = False Then
-                                                GetObjectSid(strSearchSubFolderLevelFilePathOfNTFSSecurity_outerFolder, strEachFile, "", False, False)
+                                                ShowDetailedProgressTrack(strSearchSubFolderLevelFilePathOfNTFSSecurity_outerFolder, strEachFile, "", False, False)
                                                 ValidateFolderPathPermissions(strEachFile, ValidationStatus, False)
                                             End If
                                         End If

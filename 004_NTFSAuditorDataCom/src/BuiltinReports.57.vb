@@ -105,7 +105,7 @@ Partial Public Class BuiltinReports
                                 If BoolfullcontrolInherited = True Or BoolFullControlTInherited = True Or (InheritanceMode = 3) And IsExcInherited = True And IsExcExplicit = True Then
 
                                     ' YES marks this row as coming from the inherited key.
-                                    AddFullControlReportEntry(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BasicPerm, strCurrentSID, ALLOW_ONLY, YES, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BasicPerm, strCurrentSID, ALLOW_ONLY, YES, ObjectType)
                                     ' Stops at the first match, so a duplicated "Full Control" in
                                     ' one value still gives a single row.
                                     Exit For
@@ -132,7 +132,7 @@ Partial Public Class BuiltinReports
                                 ' condition as the basic one.
                                 If BoolfullcontrolInherited = True Or BoolFullControlTInherited = True Or (InheritanceMode = 3) And IsExcInherited = True And IsExcExplicit = True Then
 
-                                    AddFullControlReportEntry(Username, strShareName, strShareFolderName, strFolderPath, strServerName, AdvancedPerm, strCurrentSID, ALLOW_ONLY, YES, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, AdvancedPerm, strCurrentSID, ALLOW_ONLY, YES, ObjectType)
 
                                     Exit For
                                 End If
@@ -159,7 +159,7 @@ Partial Public Class BuiltinReports
                                 If BoolfullcontrolInherited = True Or BoolfullControlNotInherited = True Or (InheritanceMode = 3) And IsExcInherited = True And IsExcExplicit = True Then
 
                                     ' NO marks this row as coming from the NI key.
-                                    AddFullControlReportEntry(Username, strShareName, strShareFolderName, strFolderPath, strServerName, Allevx, strCurrentSID, ALLOW_ONLY, NO, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, Allevx, strCurrentSID, ALLOW_ONLY, NO, ObjectType)
 
                                     Exit For
                                 End If
@@ -182,7 +182,7 @@ Partial Public Class BuiltinReports
                             If Allevx1 = "Full Control" Then
                                 If BoolfullcontrolInherited = True Or BoolfullControlNotInherited = True Or (InheritanceMode = 3) And IsExcInherited = True And IsExcExplicit = True Then
 
-                                    AddFullControlReportEntry(Username, strShareName, strShareFolderName, strFolderPath, strServerName, Allevx1, strCurrentSID, ALLOW_ONLY, NO, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, Allevx1, strCurrentSID, ALLOW_ONLY, NO, ObjectType)
 
                                     Exit For
                                 End If
@@ -205,7 +205,7 @@ Partial Public Class BuiltinReports
                                 ' key suffix and the type written to the row differ.
                                 If BoolfullcontrolInherited = True Or BoolFullControlTInherited = True Or (InheritanceMode = 3) And IsExcInherited = True And IsExcExplicit = True Then
 
-                                    AddFullControlReportEntry(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BasicPerm, strCurrentSID, DENY_ONLY, YES, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BasicPerm, strCurrentSID, DENY_ONLY, YES, ObjectType)
 
                                     Exit For
                                 End If
@@ -228,7 +228,7 @@ Partial Public Class BuiltinReports
                             If AdvancedPerm = "Full Control" Then
                                 If BoolfullcontrolInherited = True Or BoolFullControlTInherited = True Or (InheritanceMode = 3) And IsExcInherited = True And IsExcExplicit = True Then
 
-                                    AddFullControlReportEntry(Username, strShareName, strShareFolderName, strFolderPath, strServerName, AdvancedPerm, strCurrentSID, DENY_ONLY, YES, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, AdvancedPerm, strCurrentSID, DENY_ONLY, YES, ObjectType)
 
                                     Exit For
                                 End If
@@ -251,7 +251,7 @@ Partial Public Class BuiltinReports
                             If Denyvx3 = "Full Control" Then
                                 If BoolfullcontrolInherited = True Or BoolfullControlNotInherited = True Or (InheritanceMode = 3) And IsExcInherited = True And IsExcExplicit = True Then
 
-                                    AddFullControlReportEntry(Username, strShareName, strShareFolderName, strFolderPath, strServerName, Denyvx3, strCurrentSID, DENY_ONLY, NO, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, Denyvx3, strCurrentSID, DENY_ONLY, NO, ObjectType)
 
                                     Exit For
                                 End If
@@ -272,7 +272,7 @@ Partial Public Class BuiltinReports
                             If Denyvx4 = "Full Control" Then
                                 If BoolfullcontrolInherited = True Or BoolfullControlNotInherited = True Or (InheritanceMode = 3) And IsExcInherited = True And IsExcExplicit = True Then
 
-                                    AddFullControlReportEntry(Username, strShareName, strShareFolderName, strFolderPath, strServerName, Denyvx4, strCurrentSID, DENY_ONLY, NO, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, Denyvx4, strCurrentSID, DENY_ONLY, NO, ObjectType)
 
                                     Exit For
                                 End If
@@ -523,7 +523,7 @@ Partial Public Class BuiltinReports
                                     ' with only advanced entries still reports.
                                     If PresentBaseInheritedPermissions.Count > 0 OrElse GeneratedViewStr.Count > 0 Then
 
-                                        AddAdvancedPermissionsReportEntry(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, GeneratedViewStr, GeneratedAdvPermForReport, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                        StoreSearchCompactedPermissions(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, GeneratedViewStr, GeneratedAdvPermForReport, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                                         ' This records that the inherited row was written, so the
                                         ' basic fallback below does not add a second one.
                                         BoolNtNonExistingThanEqual_Inherited = True
@@ -542,7 +542,7 @@ Partial Public Class BuiltinReports
                             ' the basic permission lists. If the basic inherited list is empty, no
                             ' row is written.
                             If PresentBaseInheritedPermissions.Count > 0 AndAlso BoolNtNonExistingThanEqual_Inherited = False Then
-                                AddAdvancedPermissionsReportEntry(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, GeneratedViewStr, GeneratedAdvPermForReport, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                StoreSearchCompactedPermissions(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, GeneratedViewStr, GeneratedAdvPermForReport, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                             End If
                         End If
                     End If
@@ -573,7 +573,7 @@ Partial Public Class BuiltinReports
                                         ' NO plus NOTINHERITED marks an explicit row, while YES
                                         ' plus "I" marks an inherited one. Both lists of basic
                                         ' permissions are passed in either case.
-                                        AddAdvancedPermissionsReportEntry(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, GeneratedViewStr, GeneratedAdvPermForReport, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                        StoreSearchCompactedPermissions(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, GeneratedViewStr, GeneratedAdvPermForReport, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                                         BoolNtNonExistingThanEqual_NotInherited = True
 
                                     End If
@@ -590,7 +590,7 @@ Partial Public Class BuiltinReports
                             ' This basic fallback writes the explicit row only when the basic
                             ' explicit list is non-empty.
                             If PresentBaseNotInheritedPermissions.Count > 0 AndAlso BoolNtNonExistingThanEqual_NotInherited = False Then
-                                AddAdvancedPermissionsReportEntry(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, GeneratedViewStr, GeneratedAdvPermForReport, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                StoreSearchCompactedPermissions(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, GeneratedViewStr, GeneratedAdvPermForReport, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                             End If
                         End If
                     End If
@@ -614,7 +614,7 @@ Partial Public Class BuiltinReports
                                     If PresentBaseInheritedPermissions.Count > 0 OrElse GeneratedViewStr.Count > 0 Then
 
 
-                                        AddAdvancedPermissionsReportEntry(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, GeneratedViewStr, GeneratedAdvPermForReport, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                        StoreSearchCompactedPermissions(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, GeneratedViewStr, GeneratedAdvPermForReport, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                                         BoolNtNonExistingThanEqual_Inherited = True
 
                                     End If
@@ -629,7 +629,7 @@ Partial Public Class BuiltinReports
 
 
                             If PresentBaseInheritedPermissions.Count > 0 AndAlso BoolNtNonExistingThanEqual_Inherited = False Then
-                                AddAdvancedPermissionsReportEntry(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, GeneratedViewStr, GeneratedAdvPermForReport, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                StoreSearchCompactedPermissions(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, GeneratedViewStr, GeneratedAdvPermForReport, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                             End If
                         End If
                     End If
@@ -654,7 +654,7 @@ Partial Public Class BuiltinReports
                                     If PresentBaseNotInheritedPermissions.Count > 0 OrElse GeneratedViewStr.Count > 0 Then
 
 
-                                        AddAdvancedPermissionsReportEntry(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, GeneratedViewStr, GeneratedAdvPermForReport, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                        StoreSearchCompactedPermissions(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, GeneratedViewStr, GeneratedAdvPermForReport, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                                         BoolNtNonExistingThanEqual_NotInherited = True
                                     End If
                                 End If
@@ -670,7 +670,7 @@ Partial Public Class BuiltinReports
                             ' The flag tested here is always False in basic mode, so the row
                             ' depends only on the explicit basic list being non-empty.
                             If PresentBaseNotInheritedPermissions.Count > 0 AndAlso BoolNtNonExistingThanEqual_Inherited = False Then
-                                AddAdvancedPermissionsReportEntry(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, GeneratedViewStr, GeneratedAdvPermForReport, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                StoreSearchCompactedPermissions(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName, GeneratedViewStr, GeneratedAdvPermForReport, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                             End If
                         End If
                     End If

@@ -244,7 +244,7 @@ Partial Public Class BuiltinReports
             If ADConnectionManager.BackEndDatabase = 0 Then
                 ' GetnewPath fills NewSibFolderPath from FolderPath, and the derived value, not
                 ' FolderPath, is what gets stored.
-                GetnewPath(FolderPath, NewSibFolderPath, IsExtendedPath)
+                GetLocationPath(FolderPath, NewSibFolderPath, IsExtendedPath)
 
                 If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
                     If IsExtendedPath Then
@@ -313,7 +313,7 @@ Partial Public Class BuiltinReports
 
             ' The SQL Server path derives its own path from FolderPath and applies no
             ' 240-character trimming.
-            GetnewPath(FolderPath, NewSibFolderPath, IsExtendedPath)
+            GetLocationPath(FolderPath, NewSibFolderPath, IsExtendedPath)
 
             Query = "SELECT * FROM [" + ADConnectionManager.GetSQLDBName + "].dbo." + SQLTable + " Where 1=2"
 
@@ -374,7 +374,7 @@ Partial Public Class BuiltinReports
         Try
             If ADConnectionManager.BackEndDatabase = 0 Then
 
-                GetnewPath(SecFolderPath, NewSibFolderPath, IsExtended)
+                GetLocationPath(SecFolderPath, NewSibFolderPath, IsExtended)
                 If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
                     If IsExtended Then
                         ' Only extended paths on the Access backend are shortened, and only beyond
@@ -444,7 +444,7 @@ Partial Public Class BuiltinReports
         Try
             ' The SQL Server path derives its own path from SecFolderPath and applies no
             ' 240-character trimming.
-            GetnewPath(SecFolderPath, NewSibFolderPath, IsExtended)
+            GetLocationPath(SecFolderPath, NewSibFolderPath, IsExtended)
             Query = "SELECT * FROM [" + ADConnectionManager.GetSQLDBName + "].dbo." + SQLTable + " Where 1=2"
 
             If OpenSQLConnection(objConn, ADConnectionManager.GetSQLDBName) Then

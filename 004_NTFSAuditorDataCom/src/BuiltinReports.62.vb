@@ -388,7 +388,7 @@ Partial Public Class BuiltinReports
                 End If
             End If
 
-            UpdateScanProgress(strShareUNCPath, strShareUNCPath, "", False, False)
+            ShowDetailedProgressTrack(strShareUNCPath, strShareUNCPath, "", False, False)
             GetFolderObjectPermissionsForExplicitPermissions(strHostName, strShareUNCPath, blnHideIdenticalPermissons, strEnvironment)
 
             If IncludeFile Then
@@ -399,7 +399,7 @@ Partial Public Class BuiltinReports
                             blnStopExecution = True
                             Exit Sub
                         End If
-                        UpdateScanProgress(strShareUNCPath, varpath1, "", False, False)
+                        ShowDetailedProgressTrack(strShareUNCPath, varpath1, "", False, False)
                         If Not String.Equals(varpath1, strShareUNCPath) Then
                             GetFolderObjectPermissionsForExplicitPermissions(strHostName, varpath1, blnHideIdenticalPermissons, strEnvironment)
                         End If
@@ -419,7 +419,7 @@ Partial Public Class BuiltinReports
                             blnStopExecution = True
                             Exit Sub
                         End If
-                        UpdateScanProgress(strShareUNCPath, varpath1, "", False, False)
+                        ShowDetailedProgressTrack(strShareUNCPath, varpath1, "", False, False)
                         If Not String.Equals(varpath1, strShareUNCPath) Then
                             GetFolderObjectPermissionsForExplicitPermissions(strHostName, varpath1, blnHideIdenticalPermissons, strEnvironment)
                         End If
@@ -432,7 +432,7 @@ Partial Public Class BuiltinReports
                         blnStopExecution = True
                         Exit Sub
                     End If
-                    UpdateScanProgress(strShareUNCPath, varpath1, "", False, False)
+                    ShowDetailedProgressTrack(strShareUNCPath, varpath1, "", False, False)
                     If Not String.Equals(varpath1, strShareUNCPath) Then
                         GetFolderObjectPermissionsForExplicitPermissions(strHostName, varpath1, blnHideIdenticalPermissons, strEnvironment)
                     End If
@@ -452,7 +452,7 @@ Partial Public Class BuiltinReports
                         blnStopExecution = True
                         Exit Sub
                     End If
-                    UpdateScanProgress(strShareUNCPath, varpath1, "", False, False)
+                    ShowDetailedProgressTrack(strShareUNCPath, varpath1, "", False, False)
                     If Not String.Equals(varpath1, strShareUNCPath) Then
                         GetFolderObjectPermissionsForExplicitPermissions(strHostName, varpath1, blnHideIdenticalPermissons, strEnvironment)
                     End If

@@ -23,7 +23,7 @@ Partial Public Class BuiltinReports
         Dim strFolderPath As String = System.String.Empty
         Try
             If ADConnectionManager.BackEndDatabase = 0 Then
-                jp(strFullFolderPath, strFolderPath, blnTrimPath)
+                GetLocationPath(strFullFolderPath, strFolderPath, blnTrimPath)
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     If blnTrimPath = True Then
                         ' Only the SecFolderPath column is shortened. For example, a 300-character
@@ -96,7 +96,7 @@ Partial Public Class BuiltinReports
         Dim strSelectQuery As String = System.String.Empty
         Dim strFolderPath As String = System.String.Empty
         Try
-            jp(strFullFolderPath, strFolderPath, blnTrimPath)
+            GetLocationPath(strFullFolderPath, strFolderPath, blnTrimPath)
             strSelectQuery = "SELECT * FROM [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & " Where 1=2"
             If HfayH.HYMIw.OpenSQLConnection(objConnection, ADConnectionManager.GetSQLDBName()) Then
                 strInsertQuery = "Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & "([Host Name],[SecShareName],[SecFolderName],[SecFolderPath],[User Name],[Security] ,[Inherited],[Apply To],[Access Type],[Account Type],[Members],[Member Type],[Sub-Group Members],[Object Type],[FullFolderPath]) values (@HostName,@SecShareName,@SecFolderName,@SecFolderPath,@UserName,@Security,@Inherited,@ApplyTo,@AccessType,@AccountType,@Members,@MemberType,@SubGroupMembers,@ObjectType,@FullFolderPath)"
@@ -270,7 +270,7 @@ Partial Public Class BuiltinReports
             End If
             ' The share root is always processed first. The loops below skip any entry equal to
             ' ep, ordinal and case-sensitive, so the root is not stored twice.
-            il(ep, ep, "", False, False)
+            ShowDetailedProgressTrack(ep, ep, "", False, False)
             nm(strServerName, ep, blnHideIdenticalPermissions, strDomainName)
             ' The two branches differ only in the full-traversal call. The level-based modes use
             ' the same helpers in both.
@@ -287,7 +287,7 @@ Partial Public Class BuiltinReports
                             fsTfN = True
                             Exit Sub
                         End If
-                        il(ep, strFileFolder, "", False, False)
+                        ShowDetailedProgressTrack(ep, strFileFolder, "", False, False)
                         If Not String.Equals(strFileFolder, ep) Then nm(strServerName, strFileFolder, blnHideIdenticalPermissions, strDomainName)
                     Next
                 ElseIf lngSubFolderLevel <> 0 Or IncludeLeaf = True Then
@@ -307,7 +307,7 @@ Partial Public Class BuiltinReports
                             fsTfN = True
                             Exit Sub
                         End If
-                        il(ep, strFileLevelFolder, "", False, False)
+                        ShowDetailedProgressTrack(ep, strFileLevelFolder, "", False, False)
                         If Not String.Equals(strFileLevelFolder, ep) Then nm(strServerName, strFileLevelFolder, blnHideIdenticalPermissions, strDomainName)
                     Next
                 End If
@@ -319,7 +319,7 @@ Partial Public Class BuiltinReports
                             fsTfN = True
                             Exit Sub
                         End If
-                        il(ep, strFolder, "", False, False)
+                        ShowDetailedProgressTrack(ep, strFolder, "", False, False)
                         If Not String.Equals(strFolder, ep) Then nm(strServerName, strFolder, blnHideIdenticalPermissions, strDomainName)
                     Next
                 ElseIf lngSubFolderLevel <> 0 Or IncludeLeaf = True Then
@@ -337,7 +337,7 @@ Partial Public Class BuiltinReports
                             fsTfN = True
                             Exit Sub
                         End If
-                        il(ep, strLevelFolder, "", False, False)
+                        ShowDetailedProgressTrack(ep, strLevelFolder, "", False, False)
                         If Not String.Equals(strLevelFolder, ep) Then nm(strServerName, strLevelFolder, blnHideIdenticalPermissions, strDomainName)
                     Next
                 End If

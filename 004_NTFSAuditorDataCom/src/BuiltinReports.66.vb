@@ -442,7 +442,7 @@ Skip_dir:
                         End If
                     End If
                     If fsTfN = False Then
-                        InsertSerachListintoSearchTable(ep, subdirectory, "", False, False)
+                        ShowDetailedProgressTrack(ep, subdirectory, "", False, False)
                         lstFolderPath.Add(subdirectory)
 
                         If blnEnumSubFolder = True Then
@@ -546,7 +546,7 @@ Skip_dir:
             End If
             ' The root is inserted and scanned first. The loops below skip entries equal to ep
             ' (case-sensitive compare), so the root is not scanned twice.
-            InsertSerachListintoSearchTable(ep, ep, "", False, False)
+            ShowDetailedProgressTrack(ep, ep, "", False, False)
             GetFolderObjectPermissionsForDisableAccount(strServerName, ep, chkHideIdenticalPermissions, strDomainName)
 
             If Me.IncludeFile Then
@@ -565,7 +565,7 @@ Skip_dir:
                             fsTfN = True
                             Exit Sub
                         End If
-                        InsertSerachListintoSearchTable(ep, strFilepath, "", False, False)
+                        ShowDetailedProgressTrack(ep, strFilepath, "", False, False)
                         If Not String.Equals(strFilepath, ep) Then
                             GetFolderObjectPermissionsForDisableAccount(strServerName, strFilepath, chkHideIdenticalPermissions, strDomainName)
                         End If
@@ -586,7 +586,7 @@ Skip_dir:
                             fsTfN = True
                             Exit Sub
                         End If
-                        InsertSerachListintoSearchTable(ep, strFilepath, "", False, False)
+                        ShowDetailedProgressTrack(ep, strFilepath, "", False, False)
                         If Not String.Equals(strFilepath, ep) Then
                             GetFolderObjectPermissionsForDisableAccount(strServerName, strFilepath, chkHideIdenticalPermissions, strDomainName)
                         End If
@@ -602,7 +602,7 @@ Skip_dir:
                             fsTfN = True
                             Exit Sub
                         End If
-                        InsertSerachListintoSearchTable(ep, strFilepath, "", False, False)
+                        ShowDetailedProgressTrack(ep, strFilepath, "", False, False)
                         If Not String.Equals(strFilepath, ep) Then
                             GetFolderObjectPermissionsForDisableAccount(strServerName, strFilepath, chkHideIdenticalPermissions, strDomainName)
                         End If
@@ -625,7 +625,7 @@ Skip_dir:
                             Exit Sub
                         End If
 
-                        InsertSerachListintoSearchTable(ep, strFilepath, "", False, False)
+                        ShowDetailedProgressTrack(ep, strFilepath, "", False, False)
                         If Not String.Equals(strFilepath, ep) Then
                             GetFolderObjectPermissionsForDisableAccount(strServerName, strFilepath, chkHideIdenticalPermissions, strDomainName)
                         End If

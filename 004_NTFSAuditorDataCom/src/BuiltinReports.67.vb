@@ -303,7 +303,7 @@ Partial Public Class BuiltinReports
 
             ' The root is recorded before any subfolder, so a root failure still lets the
             ' subfolders run, since that method catches its own errors.
-            il(ep, ep, "", False, False)
+            ShowDetailedProgressTrack(ep, ep, "", False, False)
             GetVulnerabilitiesACEListForDestructiveAccess(strServerName, ep, blnHideIdenticalPermissons, strDomainName)
             If IncludeFile Then
                 ' The full traversal runs only when the enumeration flag is set, the subfolder
@@ -318,7 +318,7 @@ Partial Public Class BuiltinReports
                             fsTfN = True
                             Return
                         End If
-                        il(ep, ssFolder, "", False, False)
+                        ShowDetailedProgressTrack(ep, ssFolder, "", False, False)
 
                         ' The root was already recorded above, so it is skipped if the list
                         ' contains it. String.Equals is case-sensitive here, so a differently
@@ -342,7 +342,7 @@ Partial Public Class BuiltinReports
                             fsTfN = True
                             Return
                         End If
-                        il(ep, ssFolder, "", False, False)
+                        ShowDetailedProgressTrack(ep, ssFolder, "", False, False)
                         If Not String.Equals(ssFolder, ep) Then
                             GetVulnerabilitiesACEListForDestructiveAccess(strServerName, ssFolder, blnHideIdenticalPermissons, strDomainName)
                         End If
@@ -356,7 +356,7 @@ Partial Public Class BuiltinReports
                             fsTfN = True
                             Return
                         End If
-                        il(ep, ssFolder, "", False, False)
+                        ShowDetailedProgressTrack(ep, ssFolder, "", False, False)
                         If Not String.Equals(ssFolder, ep) Then
                             GetVulnerabilitiesACEListForDestructiveAccess(strServerName, ssFolder, blnHideIdenticalPermissons, strDomainName)
                         End If
@@ -376,7 +376,7 @@ Partial Public Class BuiltinReports
                             fsTfN = True
                             Return
                         End If
-                        il(ep, ssFolder, "", False, False)
+                        ShowDetailedProgressTrack(ep, ssFolder, "", False, False)
                         If Not String.Equals(ssFolder, ep) Then
                             GetVulnerabilitiesACEListForDestructiveAccess(strServerName, ssFolder, blnHideIdenticalPermissons, strDomainName)
                         End If

@@ -660,7 +660,7 @@ Partial Public Class BuiltinReports
             ' The share root is reported first. The loops below skip an entry equal to ep so it is
             ' not reported twice. The match is ordinal and case-sensitive, so the root under
             ' different casing would be processed again.
-            il(ep, ep, String.Empty, False, False)
+            ShowDetailedProgressTrack(ep, ep, String.Empty, False, False)
             nx(strServerName, ep, blnHideIdenticalPermissions, strDomainName)
 
             If IncludeFile Then
@@ -682,7 +682,7 @@ Partial Public Class BuiltinReports
                             Me.fsTfN = True
                             Return
                         End If
-                        il(ep, strFilePath, String.Empty, False, False)
+                        ShowDetailedProgressTrack(ep, strFilePath, String.Empty, False, False)
                         If Not String.Equals(strFilePath, ep) Then
                             nx(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
                         End If
@@ -710,7 +710,7 @@ Partial Public Class BuiltinReports
                                 Me.fsTfN = True
                                 Return
                             End If
-                            il(ep, strFilePath, String.Empty, False, False)
+                            ShowDetailedProgressTrack(ep, strFilePath, String.Empty, False, False)
                             If Not String.Equals(strFilePath, ep) Then
                                 nx(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
                             End If
@@ -729,7 +729,7 @@ Partial Public Class BuiltinReports
                             Me.fsTfN = True
                             Return
                         End If
-                        il(ep, strFilePath, String.Empty, False, False)
+                        ShowDetailedProgressTrack(ep, strFilePath, String.Empty, False, False)
                         If Not String.Equals(strFilePath, ep) Then
                             nx(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
                         End If
@@ -759,7 +759,7 @@ Partial Public Class BuiltinReports
                             Return
                         End If
                         For Each strFilePath As String In lstFilesCollection
-                            il(ep, strFilePath, String.Empty, False, False)
+                            ShowDetailedProgressTrack(ep, strFilePath, String.Empty, False, False)
                             If Not String.Equals(strFilePath, ep) Then
                                 nx(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
                             End If

@@ -370,7 +370,7 @@ Partial Public Class BuiltinReports
             ' BackEndDatabase 0 writes through ADO to the local database; any other value writes
             ' to SQL Server.
             If ADConnectionManager.BackEndDatabase = 0 Then
-                GetFileFolderPath(SecFolderPath, FolderSharePath, bEnableLongPathSupport)
+                GetLocationPath(SecFolderPath, FolderSharePath, bEnableLongPathSupport)
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     ' Paths longer than 240 characters go through CreateTrimmedPath only when long
                     ' path support is enabled, and only for the local database.
@@ -449,7 +449,7 @@ Partial Public Class BuiltinReports
 
         strSql = ""
         Try
-            GetFileFolderPath(SecFolderPath, FolderSharePath, bEnableLongPathSupport)
+            GetLocationPath(SecFolderPath, FolderSharePath, bEnableLongPathSupport)
             strSql = "SELECT * FROM [" & ADConnectionManager.GetSQLDBName() & "].dbo." & TableName & " Where 1=2"
             If OpenSQLConnection(cn, ADConnectionManager.GetSQLDBName()) = True Then
                 ' TableName and the database name are spliced into the statement text because

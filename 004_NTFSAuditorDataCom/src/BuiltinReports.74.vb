@@ -297,7 +297,7 @@ Partial Public Class BuiltinReports
             ' Only the MS Access backend writes the row here. Other backends go through oh, which
             ' receives the untrimmed folderPath.
             If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DatabaseAs.MSAccess Then
-                jp(folderPath, storedPath, trimPath)
+                GetLocationPath(folderPath, storedPath, trimPath)
                 If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DatabaseAs.MSAccess Then
                     If trimPath = True Then
                         ' Paths longer than 240 characters are shortened only for Access, and only

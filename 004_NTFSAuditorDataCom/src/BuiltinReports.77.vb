@@ -122,10 +122,10 @@ Partial Public Class BuiltinReports
         Dim FullFolderPath As String = String.Empty
         query = ""
         Try
-            Call TrimTheFullFolderPath(SharedResourcePath, FullFolderPath, IsCreateTrimmedPath)
+            Call GetLocationPath(SharedResourcePath, FullFolderPath, IsCreateTrimmedPath)
 
-            If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.CStoreDB.DB_ACCESS) Then
-                If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.CStoreDB.DB_ACCESS) Then
+            If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
+                If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     If (IsCreateTrimmedPath) Then
                         If (FullFolderPath.Length > 240) Then
                             If (FullFolderPath.Length > 240) Then FullFolderPath = CreateTrimmedPath(FullFolderPath)
@@ -193,10 +193,10 @@ Partial Public Class BuiltinReports
         Dim strFullFolderPath As String = String.Empty
         strQuery = ""
         Try
-            Call TrimTheFullFolderPath(FullFolderPath, strFullFolderPath, IsCreateTrimmedPath)
+            Call GetLocationPath(FullFolderPath, strFullFolderPath, IsCreateTrimmedPath)
 
-            If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.CStoreDB.DB_ACCESS) Then
-                If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.CStoreDB.DB_ACCESS) Then
+            If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
+                If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     If (IsCreateTrimmedPath) Then
                         If (strFullFolderPath.Length > 240) Then strFullFolderPath = CreateTrimmedPath(strFullFolderPath)
                     End If
@@ -256,9 +256,9 @@ Partial Public Class BuiltinReports
         Dim strFullFolderPath As String = String.Empty
         strQuery = String.Empty
         Try
-            Call TrimTheFullFolderPath(FullFolderPath, strFullFolderPath, IsCreateTrimmedPath)
+            Call GetLocationPath(FullFolderPath, strFullFolderPath, IsCreateTrimmedPath)
 
-            If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.CStoreDB.DB_ACCESS) Then
+            If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 If (IsCreateTrimmedPath) Then
                     If (strFullFolderPath.Length > 240) Then
                         If (strFullFolderPath.Length > 240) Then strFullFolderPath = CreateTrimmedPath(strFullFolderPath)

@@ -38,7 +38,7 @@ Partial Public Class BuiltinReports
                         Continue For
 
                     End If
-                    il(ep, strFile, "", False, False)
+                    ShowDetailedProgressTrack(ep, strFile, "", False, False)
                     Await mr(ServerName, AssignedDomainName, strFile, DomainName)
 
                 Next
@@ -102,7 +102,7 @@ Partial Public Class BuiltinReports
                     If fsTfN = True Then
                         Continue For
                     End If
-                    il(ep, strFolder, "", False, False)
+                    ShowDetailedProgressTrack(ep, strFolder, "", False, False)
 
 
                     ' The folder is reported before its children are walked, so output is in
@@ -124,7 +124,7 @@ NextFolder:
         Try
             ep = FolderPath
             ' ep is assigned first because every il call during the walk passes it as the root.
-            il(ep, ep, "", False, False)
+            ShowDetailedProgressTrack(ep, ep, "", False, False)
             FYB8gZ(lngOpID, ep, ServerName)
             kj()
 
@@ -207,7 +207,7 @@ NextFolder:
                         End If
                         If String.IsNullOrEmpty(strFile) = False AndAlso fsTfN = False Then
 
-                            il(ep, strFile, "", False, False)
+                            ShowDetailedProgressTrack(ep, strFile, "", False, False)
 
 
                             Await ku(lngOpID, DomainName, strFile, ServerName)
@@ -280,7 +280,7 @@ NextFolder:
                         Exit For
                     Else
 
-                        il(ep, strFolder, "", False, False)
+                        ShowDetailedProgressTrack(ep, strFolder, "", False, False)
 
 
                         If PowerSearch = True Then

@@ -42,7 +42,7 @@ Partial Public Class BuiltinReports
                         End If
                         If Not String.IsNullOrEmpty(fileObj) Then
                             If Not Me.fsTfN Then
-                                il(ep, fileObj, "", False, False)
+                                ShowDetailedProgressTrack(ep, fileObj, "", False, False)
                                 Await TraversalFileAsync(Reportname, fileObj, ExportType, bw)
                             End If
                         End If
@@ -105,7 +105,7 @@ Partial Public Class BuiltinReports
 
                         ' The folder is processed before recursing, so its own entry comes ahead
                         ' of anything found beneath it.
-                        il(ep, folderObj, "", False, False)
+                        ShowDetailedProgressTrack(ep, folderObj, "", False, False)
 
                         Await TraversalFileAsync(Reportname, folderObj, ExportType, bw)
 
@@ -195,7 +195,7 @@ NextFolder:
                         End If
                         If Not String.IsNullOrEmpty(JFolder) Then
                             If Not Me.fsTfN Then
-                                il(ep, JFolder, "", False, False)
+                                ShowDetailedProgressTrack(ep, JFolder, "", False, False)
                                 Await TraversalFileAsync(ReportName, JFolder, ExportType, bw)
 
                             End If
@@ -251,7 +251,7 @@ NextFolder:
 
                         ' Processed here at the parent's depth, so a folder one level past the
                         ' limit still gets its own entry.
-                        il(ep, FolderObj, "", False, False)
+                        ShowDetailedProgressTrack(ep, FolderObj, "", False, False)
                         Await TraversalFileAsync(ReportName, FolderObj, ExportType, bw)
 
                         ' Passing TotalSubLevels + 1 is what moves each call toward the early exit
@@ -318,7 +318,7 @@ NextFolder:
                 ' above or below fj report nothing.
                 If fj = CurrentLevel Then
                     If Not Me.fsTfN Then
-                        il(ep, Path, "", False, False)
+                        ShowDetailedProgressTrack(ep, Path, "", False, False)
                         Await TraversalFileAsync(ReportName, Path, ExportType, bw)
                     End If
 
@@ -332,7 +332,7 @@ NextFolder:
                             End If
                             If Not String.IsNullOrEmpty(FileObj) Then
                                 If Not Me.fsTfN Then
-                                    il(ep, FileObj, "", False, False)
+                                    ShowDetailedProgressTrack(ep, FileObj, "", False, False)
                                     Await TraversalFileAsync(ReportName, FileObj, ExportType, bw)
                                 End If
                             End If

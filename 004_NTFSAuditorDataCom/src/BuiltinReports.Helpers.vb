@@ -58,4 +58,73 @@ Partial Public Class BuiltinReports
         Return True
     End Function
 
+    ''' <summary>
+    ''' The path as the report rows show it: an extended-length path ("\\?\UNC\srv\share\x" or
+    ''' "\\?\C:\x") in its ordinary form ("\\srv\share\x", "C:\x"). The callers shorten it for
+    ''' Access afterwards when blnTrimPath is set.
+    ''' </summary>
+    Private Sub GetLocationPath(ByVal strPath As String, ByRef strLocationPath As String, ByVal blnTrimPath As Boolean)
+        strLocationPath = IIf(strPath Is Nothing, String.Empty, strPath)
+        If strLocationPath.StartsWith("\\?\UNC\", StringComparison.OrdinalIgnoreCase) Then
+            strLocationPath = "\\" & strLocationPath.Substring(8)
+        ElseIf strLocationPath.StartsWith("\\?\") Then
+            strLocationPath = strLocationPath.Substring(4)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Shows where the collection is: strFolder (the share being scanned) in the folder box and
+    ''' strMessage, or else strProcessingPath, in the processing box the caller handed over
+    ''' (the PowerExport text boxes when blnPowerExport is set).
+    ''' </summary>
+    Private Sub ShowDetailedProgressTrack(ByVal strFolder As String, ByVal strProcessingPath As String, ByVal strMessage As String, ByVal blnPowerExport As Boolean, ByVal blnStatusOnly As Boolean)
+        Dim strProcessing As String = IIf(String.IsNullOrEmpty(strMessage), strProcessingPath, strMessage)
+        If blnPowerExport Then
+            SetProgressText(mtxtPermissionReportFolder_PowerExport, strFolder)
+            SetProgressText(mtxtPermissionReportFolderProcessing_PowerExport, strProcessing)
+        Else
+            If Not blnStatusOnly Then SetProgressText(mrtbPermissionReportFolder, strFolder)
+            SetProgressText(mrtbPermissionReportFolderProcessing, strProcessing)
+        End If
+    End Sub
+
+    Private Sub SetProgressText(ByVal ctlTarget As Control, ByVal strText As String)
+        If ctlTarget Is Nothing OrElse ctlTarget.IsDisposed Then Exit Sub
+        If ctlTarget.InvokeRequired Then
+            ctlTarget.BeginInvoke(New Action(Of Control, String)(AddressOf SetProgressText), ctlTarget, strText)
+        Else
+            ctlTarget.Text = strText
+        End If
+    End Sub
+
+    ''' <summary>An information line in the error log (no error number).</summary>
+    Public Sub WriteToLog(ByVal aMessage As String)
+        WriteToLog(0, aMessage, "Built-in Reports", String.Empty)
+    End Sub
+
+    ''' <summary>True when one of the permission names is "Full control" (ignoring case).</summary>
+    Private Function IsFullControlPermission(ByVal arrPermissions As String()) As Boolean
+        If arrPermissions Is Nothing Then Return False
+        For Each strPermission As String In arrPermissions
+            If String.Equals(Trim(strPermission), mstrAdvancedPermissionNames(0), StringComparison.OrdinalIgnoreCase) Then Return True
+        Next
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' One search-result row for a single matched permission: the row of the list form above with
+    ''' strPermission as the item's permission (inherited rows, InheritanceEnabled YES) or as its
+    ''' not-inherited permission (NO).
+    ''' </summary>
+    Private Sub StoreSearchCompactedPermissions(ByVal Username As String, ByRef Sharename As String, ByRef SecurableItemname As String, ByRef FolderPath As String, ByVal ServerName As String, ByVal strPermission As String, ByVal strCurrentSID As String, ByVal strAccessControlType As String, ByVal InheritanceEnabled As String, ByVal ItemObejectType As String)
+        Dim lstPermission As New List(Of String)
+        Dim lstNone As New List(Of String)
+        lstPermission.Add(strPermission)
+        If String.Equals(InheritanceEnabled, YES, StringComparison.InvariantCultureIgnoreCase) Then
+            StoreSearchCompactedPermissions(Username, Sharename, SecurableItemname, FolderPath, ServerName, lstNone, lstNone, lstPermission, lstNone, strCurrentSID, strAccessControlType, InheritanceEnabled, ItemObejectType, INHERITED, lstNone, lstNone, False)
+        Else
+            StoreSearchCompactedPermissions(Username, Sharename, SecurableItemname, FolderPath, ServerName, lstNone, lstNone, lstNone, lstPermission, strCurrentSID, strAccessControlType, InheritanceEnabled, ItemObejectType, NOTINHERITED, lstNone, lstNone, False)
+        End If
+    End Sub
+
 End Class
