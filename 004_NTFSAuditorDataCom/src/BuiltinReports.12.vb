@@ -95,7 +95,7 @@ Partial Public Class BuiltinReports
                     ' A cancelled login skips the connection attempt, and mblnIsConnected keeps
                     ' its current value.
                     If Not vCoreObject = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled Then
-                        mblnIsConnected = mdlConnection.ConnectToComputer(_ObjCMConnectionManager, AssignedDomainName, AssignedDomainController, "root\cimv2", mstrUserName, mstrPassword, vInputTable, blnIsGetConnectionObject, MainWindowHandle, EnumerateFolderStatus, blnIsEncryptReport, vUserName, IsLocalMachine)
+                        mblnIsConnected = HfayH.HYMIw.ConnectToComputer(_ObjCMConnectionManager, AssignedDomainName, AssignedDomainController, "root\cimv2", mstrUserName, mstrPassword, vInputTable, blnIsGetConnectionObject, MainWindowHandle, EnumerateFolderStatus, blnIsEncryptReport, vUserName, IsLocalMachine)
                         ' When blnIsEncryptReport comes back True, the credentials are read again
                         ' from the connection manager, so later steps use what the manager holds.
                         If blnIsEncryptReport = True Then

@@ -309,9 +309,9 @@ Partial Public Class BuiltinReports
 
                 query = String.Empty
 
-                ' [Share Path] comes from CurrentSharePath, not from a parameter, so that value
+                ' [Share Path] comes from strShareUNCPath, not from a parameter, so that value
                 ' must be set for the current share before this is called.
-                query = "INSERT INTO " & tableName & "([Host Name],[Share Name],[Folder/File Name],[Folder/File Type],[Folder/File Path],[Owner],[Share Path],[Full Path]) VALUES (" & HfayH.HYMIw.Quotes(hostName) & "," & HfayH.HYMIw.Quotes(shareName) & "," & HfayH.HYMIw.Quotes(folderName) & "," & HfayH.HYMIw.Quotes(folderType) & "," & HfayH.HYMIw.Quotes(locationPath) & "," & HfayH.HYMIw.Quotes(ownerName) & "," & HfayH.HYMIw.Quotes(CurrentSharePath) & "," & HfayH.HYMIw.Quotes(fullPath) & ")"
+                query = "INSERT INTO " & tableName & "([Host Name],[Share Name],[Folder/File Name],[Folder/File Type],[Folder/File Path],[Owner],[Share Path],[Full Path]) VALUES (" & HfayH.HYMIw.Quotes(hostName) & "," & HfayH.HYMIw.Quotes(shareName) & "," & HfayH.HYMIw.Quotes(folderName) & "," & HfayH.HYMIw.Quotes(folderType) & "," & HfayH.HYMIw.Quotes(locationPath) & "," & HfayH.HYMIw.Quotes(ownerName) & "," & HfayH.HYMIw.Quotes(strShareUNCPath) & "," & HfayH.HYMIw.Quotes(fullPath) & ")"
 
                 returnStatus = ExecuteSingleSQLQuery(CurrentPath(DatabaseName), query, "StoreFileProperties")
             Else

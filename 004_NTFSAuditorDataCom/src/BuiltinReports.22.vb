@@ -695,7 +695,7 @@ Partial Public Class BuiltinReports
         Dim SQLQuery As String
         Dim Dupquery As String = String.Empty
         Try
-            GetSecFolderPath(FullFolderPath, Dupquery, SentToXls)
+            GetLocationPath(FullFolderPath, Dupquery, SentToXls)
             If OpenSQLConnection(sqlConnection, "Master") Then
 
                 ' The database and table names are concatenated into the text because identifiers
@@ -764,7 +764,7 @@ Partial Public Class BuiltinReports
 
         Try
 
-            GetSecFolderPath(FullFolderPath, dupquery, SentToXls)
+            GetLocationPath(FullFolderPath, dupquery, SentToXls)
 
             SelectQuery = "SELECT * FROM [" & ADConnectionManager.GetSQLDBName() & "]" & ".dbo." & TableName & " Where 1=2"
 

@@ -375,7 +375,7 @@ Partial Public Class BuiltinReports
 
     ''' <summary>
     ''' BackEndDatabase 0 writes to the local PowerSearch.dat store. Any other value goes to SQL
-    ''' Server. TaskName comes from ReportName and Share Path from strSharePath, not from the
+    ''' Server. TaskName comes from ReportName and Share Path from strShareUNCPath, not from the
     ''' parameters.
     ''' </summary>
     Private Function StoreSearchProperties(ByVal strTableName As String, ByVal strHostName As String, ByVal strShareName As String, ByVal strItemName As String, ByVal strFullPath As String, ByVal strOwner As String, ByVal strItemType As String, ByVal strPermissions As String) As Boolean
@@ -386,7 +386,7 @@ Partial Public Class BuiltinReports
             If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
                 ' The Folder/File Path column holds the folder derived from strFullPath. The full
                 ' path itself goes to the last column.
-                GetFolderPathFromFullPath(strFullPath, strFolderPath, False)
+                GetLocationPath(strFullPath, strFolderPath, False)
                 Dim strInsertQuery As String = ""
                 ' Every value goes through Quotes before being joined into the statement text.
                 strInsertQuery = "INSERT INTO " & strTableName & "([TaskName],[Host Name],[Share Name],[Folder/File Name],[Folder/File Path],[Owner],[Share Path],[Full Path]) VALUES (" & _
@@ -396,7 +396,7 @@ Partial Public Class BuiltinReports
                     HfayH.HYMIw.Quotes(strItemName) & "," & _
                     HfayH.HYMIw.Quotes(strFolderPath) & "," & _
                     HfayH.HYMIw.Quotes(strOwner) & "," & _
-                    HfayH.HYMIw.Quotes(strSharePath) & "," & _
+                    HfayH.HYMIw.Quotes(strShareUNCPath) & "," & _
                     HfayH.HYMIw.Quotes(strFullPath) & ")"
                 StoreSearchProperties = ExecuteAccessQuery(CurrentPath("PowerSearch.dat"), strInsertQuery, "StoreSearchProperties")
             Else
@@ -420,7 +420,7 @@ Partial Public Class BuiltinReports
         Dim sqlCmd As SqlCommand
         Dim strFolderPath As String = String.Empty
         Try
-            GetFolderPathFromFullPath(strFullPath, strFolderPath, False)
+            GetLocationPath(strFullPath, strFolderPath, False)
             ' The connection is opened against "Master", which is why the table name is qualified
             ' with the database from GetSQLDBName.
             If HfayH.HYMIw.OpenSQLConnection(sqlConn, "Master") Then
@@ -433,7 +433,7 @@ Partial Public Class BuiltinReports
                     HfayH.HYMIw.Quotes(strItemName) & "," & _
                     HfayH.HYMIw.Quotes(strFolderPath) & "," & _
                     HfayH.HYMIw.Quotes(strOwner) & "," & _
-                    HfayH.HYMIw.Quotes(strSharePath) & "," & _
+                    HfayH.HYMIw.Quotes(strShareUNCPath) & "," & _
                     HfayH.HYMIw.Quotes(strFullPath) & ")"
                 sqlCmd = New SqlCommand(strInsertQuery, sqlConn)
                 sqlCmd.ExecuteNonQuery()

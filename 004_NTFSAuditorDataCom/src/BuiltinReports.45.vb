@@ -247,7 +247,7 @@ Partial Public Class BuiltinReports
             eg5ivZ = New BufferBlock(Of FolderPipeline.FolderWorkItem)(New DataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount})
             ' With MaxDegreeOfParallelism above 1 the handler runs on several threads at once,
             ' so any field it touches is shared between them.
-            gr = New ActionBlock(Of FolderPipeline.FolderWorkItem)(New Func(Of FolderPipeline.FolderWorkItem, Task)(AddressOf LinkToShareFolderFileDetailsAsync), New ExecutionDataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
+            gr = New ActionBlock(Of FolderPipeline.FolderWorkItem)(New Func(Of FolderPipeline.FolderWorkItem, Task)(AddressOf LinkToShareFolderDetailsAsync), New ExecutionDataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
             ' PropagateCompletion lets Complete on eg5ivZ complete gr after gr has drained,
             ' and passes a fault on as well. gr.Completion therefore marks the end of all
             ' queued work.

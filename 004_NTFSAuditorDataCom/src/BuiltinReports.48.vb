@@ -26,11 +26,11 @@ Partial Public Class BuiltinReports
             ' Result 5 is handled on its own path. There the read is tried again only after both
             ' the session check and the registry check pass. Otherwise the method returns an empty
             ' list.
-            intRet = gw(strServername, strUserName, 0, 1, ptrBuffer, 1024, intEntriesRead, intTotalEntries)
+            intRet = NetUserGetLocalGroups(strServername, strUserName, 0, 1, ptrBuffer, 1024, intEntriesRead, intTotalEntries)
             If intRet = 5 Then 'no access right,limited build-in users 
                 If HfayH.HYMIw.CheckSessionStatus(strServername, IsInteractive) = True Then
                     If HfayH.HYMIw.IsRegistryAccessAllowed(strServername, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") = True Then
-                        intRet = gw(strServername, strUserName, 0, 1, ptrBuffer, 1024, intEntriesRead, intTotalEntries)
+                        intRet = NetUserGetLocalGroups(strServername, strUserName, 0, 1, ptrBuffer, 1024, intEntriesRead, intTotalEntries)
                         If intRet = 0 Then
                             For It As Integer = 0 To intEntriesRead - 1
                                 ' Entries sit one after another as fixed-size structures, so entry
@@ -46,12 +46,12 @@ Partial Public Class BuiltinReports
                                 End If
                             Next
                             ' The buffer is released only after every entry has been copied out.
-                            gx(ptrBuffer)
+                            NetApiBufferFree(ptrBuffer)
                         End If
                     End If
                 End If
             Else
-                intRet = gw(strServername, strUserName, 0, 1, ptrBuffer, 1024, intEntriesRead, intTotalEntries)
+                intRet = NetUserGetLocalGroups(strServername, strUserName, 0, 1, ptrBuffer, 1024, intEntriesRead, intTotalEntries)
                 If (intRet = 0) Then
                     For It As Integer = 0 To intEntriesRead - 1
                         Dim itPtr As New IntPtr(ptrBuffer.ToInt32() + intOffset)
@@ -61,7 +61,7 @@ Partial Public Class BuiltinReports
                             strBufGrp.Add(grpInfo.GroupName)
                         End If
                     Next
-                    gx(ptrBuffer)
+                    NetApiBufferFree(ptrBuffer)
                 End If
             End If
         Catch ex As Exception
@@ -357,12 +357,12 @@ Partial Public Class BuiltinReports
             End If
             Dim newStruct As New LOCALGROUP_MEMBERS_INFO_3
             Dim intTotalEntries As Integer
-            intRet = cJmiQ(ServerName, strGrpName, 0, ptrBuffer, -1, intEntriesRead, intTotalEntries, IntPtr.Zero)
+            intRet = NetGroupGetUsers(ServerName, strGrpName, 0, ptrBuffer, -1, intEntriesRead, intTotalEntries, IntPtr.Zero)
             If intRet = 5 Then
                 If HfayH.HYMIw.CheckSessionStatus(ServerName, IsInteractive) = True Then
                     If HfayH.HYMIw.IsRegistryAccessAllowed(ServerName, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") = True Then
                         Dim offset As Integer = 0
-                        intRet = cJmiQ(ServerName, GroupName, 0, ptrBuffer, -1, intEntriesRead, intTotalEntries, IntPtr.Zero)
+                        intRet = NetGroupGetUsers(ServerName, GroupName, 0, ptrBuffer, -1, intEntriesRead, intTotalEntries, IntPtr.Zero)
                         If (intRet = 0) Then
                             For a As Integer = 0 To (intEntriesRead - 1)
                                 Dim itPtr As New IntPtr(ptrBuffer.ToInt32() + offset)
@@ -376,14 +376,14 @@ Partial Public Class BuiltinReports
                             Next
                         End If
                         ' Released only inside the checks, once the retry path has been taken.
-                        gx(ptrBuffer)
+                        NetApiBufferFree(ptrBuffer)
                     End If
                 End If
             Else
                 Dim newStruct2 As New LOCALGROUP_MEMBERS_INFO_3
                 Dim ndx2 As IntPtr
                 Dim offset2 As Integer = 0
-                intRet = cJmiQ(ServerName, strGrpName, 0, ptrBuffer, -1, intEntriesRead, intTotalEntries, IntPtr.Zero)
+                intRet = NetGroupGetUsers(ServerName, strGrpName, 0, ptrBuffer, -1, intEntriesRead, intTotalEntries, IntPtr.Zero)
                 If (intRet = 0) Then
                     For a As Integer = 0 To (intEntriesRead - 1)
                         ndx2 = New IntPtr(ptrBuffer.ToInt32() + offset2)
@@ -394,7 +394,7 @@ Partial Public Class BuiltinReports
                         End If
                     Next
                 End If
-                gx(ptrBuffer)
+                NetApiBufferFree(ptrBuffer)
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetLocalCustomGroupMemberhip")

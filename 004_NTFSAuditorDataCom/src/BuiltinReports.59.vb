@@ -238,7 +238,7 @@ Partial Public Class BuiltinReports
             ' waits for free space. For example, on 8 processors at most 8 items can wait in the
             ' buffer and 8 in the action block, with up to 8 running at once.
             gs = New BufferBlock(Of FolderPipeline.FolderWorkItem)(New DataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount})
-            gt = New ActionBlock(Of FolderPipeline.FolderWorkItem)(New Func(Of FolderPipeline.FolderWorkItem, Task)(AddressOf ProcessNestedGroupsFolderDetails), New ExecutionDataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
+            gt = New ActionBlock(Of FolderPipeline.FolderWorkItem)(New Func(Of FolderPipeline.FolderWorkItem, Task)(AddressOf ProcessNestedGroupFolderItem), New ExecutionDataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
 
             ' Completing gs also completes gt once the buffered items have drained, so callers can
             ' wait on gt.Completion.

@@ -40,10 +40,10 @@ Partial Public Class BuiltinReports
         Dim blnIsValidMatch As Boolean = False
         Try
             strServerName = ServerName
-            UpdateStatus(ep, strFullName, "", False, False)
-            ' The share column is taken from strCurrentTopDir, not strShareName, and only its last
+            ShowDetailedProgressTrack(ep, strFullName, "", False, False)
+            ' The share column is taken from strShareUNCPath, not strShareName, and only its last
             ' path segment is kept.
-            strShareOwner = GetShareFolderNameFromUNCPath(strCurrentTopDir)
+            strShareOwner = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strShareOwner = Path.GetFileName(strShareOwner)
             Dim strAccountDomain As String = String.Empty
             GetAccountDetailsFromSid(eSecurity.IdentityReference, strServerName, strDomainAndName, Flags, strAccountDomain)
@@ -90,13 +90,13 @@ Partial Public Class BuiltinReports
             End If
             If Flags = "Alias" Or Flags = "Group" Then
                 strAccountType = "Group"
-                id = ObjectType.otGroup
+                id = ObjectType.Group
             ElseIf (Flags = "User") Or strDomainAndName = UNKNOWN_ACCOUNT Then
                 strAccountType = "User"
-                id = ObjectType.otUser
+                id = ObjectType.User
             ElseIf Flags = "Well Known Sid" Then
                 strAccountType = "Well Known Sid"
-                id = ObjectType.otWellKnown
+                id = ObjectType.WellKnownSid
             End If
             ' If Tboj4Z holds non-blank text, fsTfN is set and the entry is left before anything
             ' is queued or reported.
@@ -108,7 +108,7 @@ Partial Public Class BuiltinReports
             End If
             ' Groups are not expanded here. They are queued in gg together with the row data
             ' already computed for this entry.
-            If (id = ObjectType.otGroup And Not strDomainAndName = UNKNOWN_ACCOUNT) Then
+            If (id = ObjectType.Group And Not strDomainAndName = UNKNOWN_ACCOUNT) Then
                 Dim objGroupMember As GroupMemeberInfo = New GroupMemeberInfo
                 objGroupMember.ServerName = ServerName
                 objGroupMember.strShareName = strShareName
@@ -124,7 +124,7 @@ Partial Public Class BuiltinReports
                 objGroupMember.objType = id
                 objGroupMember.strDomainName = StrDomainName
                 gg.Add(objGroupMember)
-            ElseIf (id = ObjectType.otUser) Then
+            ElseIf (id = ObjectType.User) Then
                 If Not String.IsNullOrEmpty(strAssLocation) Then
                     For Each strOU As KeyValuePair(Of String, DomainDCInfo) In gf
                         If String.Equals(strOU.Key, strAssLocation, StringComparison.InvariantCultureIgnoreCase) Then
@@ -226,7 +226,7 @@ Partial Public Class BuiltinReports
                         End If
                     Next
                 End If
-            ElseIf (id = ObjectType.otWellKnown) Then
+            ElseIf (id = ObjectType.WellKnownSid) Then
                 ' Well-known SIDs are written directly, with no account status lookup and no
                 ' filtering.
                 StoreFolderSecurity(MtFKiZ, AssignedServerName, strShareOwner, strFileName, strFullName, strDomainAndName, strPermission, strIsInherited, ApplyTo, strAccountType, strAccessType, "", "Explicitly assigned", False)
@@ -257,7 +257,7 @@ Partial Public Class BuiltinReports
         Dim strMembers As New List(Of String)
         Dim TraversalGroups As New List(Of String)
         Try
-            If objType = ObjectType.otGroup Then
+            If objType = ObjectType.Group Then
                 If strTraversalOrganization.Contains(INHERITEDFRO) Then
                     strTraversalOrganization = strObjectName
                 Else
@@ -322,7 +322,7 @@ Partial Public Class BuiltinReports
             End If
 
 
-            UpdateStatus(ep, CurrentGroup, String.Empty, True, False)
+            ShowDetailedProgressTrack(ep, CurrentGroup, String.Empty, True, False)
             ' Level 2 returns LOCALGROUP_MEMBERS_INFO_2 records. A maximum length of -1 asks for
             ' all entries in one buffer, so there is no resume loop. Only the bare group name is
             ' accepted here.
@@ -386,7 +386,7 @@ Partial Public Class BuiltinReports
                                 End If
                             Next
                         End If
-                        gx(bufptr)
+                        NetApiBufferFree(bufptr)
                     End If
                 End If
 
@@ -454,7 +454,7 @@ Partial Public Class BuiltinReports
 
 
                 End If
-                gx(bufptr)
+                NetApiBufferFree(bufptr)
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetLocalCustomGroupMemberhipForNestedGroups")

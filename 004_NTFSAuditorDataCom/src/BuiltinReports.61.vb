@@ -420,7 +420,7 @@ L1:
             ' The Access branch builds the INSERT as literal text through Quotes. Any other back
             ' end goes to the parameterized SQL Server insert.
             If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess Then
-                GetDisplayFolderPath(strFullFolderPath, strFolderPath, blnTrimPath)
+                GetLocationPath(strFullFolderPath, strFolderPath, blnTrimPath)
                 If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess Then
                     ' Paths are shortened only when blnTrimPath is True and the display path
                     ' exceeds 240 characters. Every call in this class passes False.
@@ -464,7 +464,7 @@ L1:
         Dim strFolderPath As String = String.Empty
         strSQL = String.Empty
         Try
-            GetDisplayFolderPath(strFullFolderPath, strFolderPath, blnTrimPath)
+            GetLocationPath(strFullFolderPath, strFolderPath, blnTrimPath)
             If OpenSQLConnection(objConnection, ADConnectionManager.GetSQLDBName()) Then
                 strSQL = "Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & "([Host Name],[SecShareName],[SecFolderName],[SecFolderPath],[User Name],[Security] ,[Inherited],[Apply To],[Type(Inherited & Explicit)],[Access Type],[Account Type],[FullFolderPath]) values (@HostName,@ShareName,@FolderName,@FolderPath,@UserName,@Security,@Inherited,@ApplyTo,@TraversalOrder,@AccessType,@AccountType,@FullFolderPath)"
                 objCommand = New SqlCommand(strSQL, objConnection)

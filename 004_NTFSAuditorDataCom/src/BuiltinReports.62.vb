@@ -406,13 +406,13 @@ Partial Public Class BuiltinReports
                     Next
                 ElseIf Not (lngShareFolderlevel = 0) Or IncludeLeaf Then
                     If IncludeUpto Then
-                        GetSubFoldersUptoLevel(strSecuredFolderpath, 0, pathArray)
+                        ProcessSVFoldersUptoNLevels(strSecuredFolderpath, 0, pathArray)
                     ElseIf IncludeOnlyon Then
-                        GetSubFoldersOnlyOnLevel(strSecuredFolderpath, 0, pathArray)
+                        ProcessSVFoldersOnlyNLevels(strSecuredFolderpath, 0, pathArray)
                     ElseIf IncludeAfter Then
-                        GetSubFoldersAfterLevel(strSecuredFolderpath, 0, pathArray)
+                        ProcessSVFolderAfterNLevles(strSecuredFolderpath, 0, pathArray)
                     ElseIf IncludeLeaf Then
-                        GetLeafSubFolders(strSecuredFolderpath, pathArray)
+                        ProcessSVFolderLeafNLevels(strSecuredFolderpath, pathArray)
                     End If
                     For Each varpath1 As String In pathArray
                         If txtStopStatus IsNot Nothing AndAlso Not String.IsNullOrEmpty(txtStopStatus.Text.Trim()) Then
@@ -439,13 +439,13 @@ Partial Public Class BuiltinReports
                 Next
             ElseIf Not (lngShareFolderlevel = 0) Or IncludeLeaf Then
                 If IncludeUpto Then
-                    GetSubFoldersUptoLevel(strSecuredFolderpath, 0, pathArray)
+                    ProcessSVFoldersUptoNLevels(strSecuredFolderpath, 0, pathArray)
                 ElseIf IncludeOnlyon Then
-                    GetSubFoldersOnlyOnLevel(strSecuredFolderpath, 0, pathArray)
+                    ProcessSVFoldersOnlyNLevels(strSecuredFolderpath, 0, pathArray)
                 ElseIf IncludeAfter Then
-                    GetSubFoldersAfterLevel(strSecuredFolderpath, 0, pathArray)
+                    ProcessSVFolderAfterNLevles(strSecuredFolderpath, 0, pathArray)
                 ElseIf IncludeLeaf Then
-                    GetLeafSubFolders(strSecuredFolderpath, pathArray)
+                    ProcessSVFolderLeafNLevels(strSecuredFolderpath, pathArray)
                 End If
                 For Each varpath1 As String In pathArray
                     If txtStopStatus IsNot Nothing AndAlso Not String.IsNullOrEmpty(txtStopStatus.Text.Trim()) Then

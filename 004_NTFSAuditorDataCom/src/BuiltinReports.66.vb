@@ -573,13 +573,13 @@ Skip_dir:
 
                 ElseIf lngSubfolderlevel <> 0 Or Me.IncludeLeaf = True Then
                     If Me.IncludeUpto Then
-                        GetIncludeUpto(strPath, 0, lstFolderPath)
+                        ProcessSVFoldersUptoNLevels(strPath, 0, lstFolderPath)
                     ElseIf Me.IncludeOnlyon Then
-                        GetIncludeOnlyon(strPath, 0, lstFolderPath)
+                        ProcessSVFoldersOnlyNLevels(strPath, 0, lstFolderPath)
                     ElseIf Me.IncludeAfter Then
-                        GetIncludeAfter(strPath, 0, lstFolderPath)
+                        ProcessSVFolderAfterNLevles(strPath, 0, lstFolderPath)
                     ElseIf Me.IncludeLeaf Then
-                        GetIncludeLeaf(strPath, lstFolderPath)
+                        ProcessSVFolderLeafNLevels(strPath, lstFolderPath)
                     End If
                     For Each strFilepath As String In lstFolderPath
                         If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) = True Then
@@ -611,13 +611,13 @@ Skip_dir:
                 ElseIf lngSubfolderlevel <> 0 Or Me.IncludeLeaf = True Then
 
                     If Me.IncludeUpto Then
-                        GetIncludeUpto(strPath, 0, lstFolderPath)
+                        ProcessSVFoldersUptoNLevels(strPath, 0, lstFolderPath)
                     ElseIf Me.IncludeOnlyon Then
-                        GetIncludeOnlyon(strPath, 0, lstFolderPath)
+                        ProcessSVFoldersOnlyNLevels(strPath, 0, lstFolderPath)
                     ElseIf Me.IncludeAfter Then
-                        GetIncludeAfter(strPath, 0, lstFolderPath)
+                        ProcessSVFolderAfterNLevles(strPath, 0, lstFolderPath)
                     ElseIf Me.IncludeLeaf Then
-                        GetIncludeLeaf(strPath, lstFolderPath)
+                        ProcessSVFolderLeafNLevels(strPath, lstFolderPath)
                     End If
                     For Each strFilepath As String In lstFolderPath
                         If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) = True Then

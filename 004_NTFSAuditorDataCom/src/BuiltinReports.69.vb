@@ -241,7 +241,7 @@ Partial Public Class BuiltinReports
                         objObjectType = mGlob.ObjectType.User
                     ElseIf strActualDomainName = "Well Known Sid" Then
                         strObjectType = "Well Known Sid"
-                        objObjectType = mGlob.ObjectType.WellKnown
+                        objObjectType = mGlob.ObjectType.WellKnownSid
                     End If
                     ' Account status is looked up only for users, and only when a domain
                     ' controller name is available.

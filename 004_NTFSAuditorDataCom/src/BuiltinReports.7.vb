@@ -348,7 +348,7 @@ Partial Public Class BuiltinReports
             ' 8-core machine that is at most 8 items in gl and 8 waiting in gk. Once both are
             ' full, Post on gk returns False and SendAsync waits for room.
             gk = New BufferBlock(Of FolderPipeline.FolderWorkItem)(New DataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount})
-            gl = New ActionBlock(Of FolderPipeline.FolderWorkItem)(AddressOf ot, New ExecutionDataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
+            gl = New ActionBlock(Of FolderPipeline.FolderWorkItem)(AddressOf TraverseEffectivePermissionFolderDetails, New ExecutionDataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
             ' PropagateCompletion makes gl complete once gk has been completed and drained, which
             ' is what EffectiveFolderWaitAll awaits.
             gk.LinkTo(gl, New DataflowLinkOptions With {.PropagateCompletion = True})
@@ -955,7 +955,7 @@ Partial Public Class BuiltinReports
             gm = New BufferBlock(Of FolderPipeline.FolderWorkItem)(New DataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount})
             ' Same bounds as the folder pipeline: at most Environment.ProcessorCount items running
             ' in gn and as many again waiting in gm.
-            gn = New ActionBlock(Of FolderPipeline.FolderWorkItem)(AddressOf ou, New ExecutionDataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
+            gn = New ActionBlock(Of FolderPipeline.FolderWorkItem)(AddressOf TraverseEffectiveFileDetails, New ExecutionDataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
             gm.LinkTo(gn, New DataflowLinkOptions With {.PropagateCompletion = True})
 
         Catch ex As Exception

@@ -648,7 +648,7 @@ Partial Public Class BuiltinReports
 
                         End If
 
-                        gx(lpMemberInfo)
+                        NetApiBufferFree(lpMemberInfo)
 
                     End If
 
@@ -755,7 +755,7 @@ Partial Public Class BuiltinReports
 
                 End If
 
-                gx(lpMemberInfo)
+                NetApiBufferFree(lpMemberInfo)
 
             End If
 

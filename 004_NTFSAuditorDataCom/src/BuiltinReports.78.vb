@@ -141,7 +141,7 @@ Partial Public Class BuiltinReports
         Dim strFolderPath As String = String.Empty
         strQuery = String.Empty
         Try
-            GetSecFolderPath(strFullFolderPath, strFolderPath, blnTrimPath)
+            GetLocationPath(strFullFolderPath, strFolderPath, blnTrimPath)
             ' BackEndDatabase 0 selects the Access database through OleDb. Any other value writes
             ' through the SQL Server connection, which is then expected to be non-null.
             If ADConnectionManager.BackEndDatabase = 0 Then

@@ -403,7 +403,7 @@ Partial Public Class BuiltinReports
         Try
             db = DatabaseName.Substring(DatabaseName.LastIndexOf("\") + 1)
 
-            If ADConnectionManager.BackEndDatabase = BackendDB.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 oConn = CreateObject("ADODB.Connection")
                 rs = CreateObject("ADODB.Recordset")
@@ -425,7 +425,7 @@ Partial Public Class BuiltinReports
 
                 CloseConnection(oConn)
 
-            ElseIf ADConnectionManager.BackEndDatabase = BackendDB.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 db = ADConnectionManager.GetSQLDBName()
                 If OpenDBConnectionEx(oConn, db) Then
                     If OpenRecordsetEx(oConn, rs, "Select * from [" & _

@@ -1,6 +1,41 @@
 Partial Public Class BuiltinReports
 
     ''' <summary>
+    ''' Module-level state the folder-permission collection resets per run and reads back: the last
+    ''' error text, the folder in progress, the group-view row written after the loop, and the
+    ''' local machine's SID for the local-group checks.
+    ''' </summary>
+    Private mStrErrorString As String
+    Private eq As String
+    Private mBoolIsExcludePermissions As Boolean
+    Private mintColcount As Integer
+    Private mintRowcount As Integer
+    Private mstrShareName As String
+    Private mstrSharePath As String
+    Private mstrFolderName As String
+    Private mstrFolderPath As String
+    Private mStrOwnername As String
+    Private mStrBuiltInPermission As String
+    Private mStrServerName As String
+    Private mStrPermission As String
+    Private mStrSpecialPermissionInIDStr As String
+    Private mStrSpecialPermissionInName As String
+    Private mGroupID As String
+    Private mStrSID As String
+    Private mStrIsInherited As String
+    Private mStrApplyTo As String
+    Private mStrSubject As String
+    Private mStrSpecialPermissions As String
+    Private mStrAllowDeny As String
+    Private mStrRealSID As String
+    Private mStrGroupMembers As String
+    Private mStrMembersDisplayName As String
+    Private mStrGroupOwner As String
+    Private LocalMachineSid As System.Security.Principal.SecurityIdentifier
+    Private pPAQm As Integer
+    Private gPubLoginID As String = Environment.UserName
+
+    ''' <summary>
     ''' Permission lists are names each ended by PERM_SEPERATOR ("Read#Write#"). Returns the list
     ''' with each name once (first occurrence kept, compared ignoring case), each again ended by
     ''' "#". Nothing gives an empty string.
