@@ -205,11 +205,11 @@ Partial Public Class BuiltinReports
                                 strMembers = member.Members
                                 strUserName = member.Type
                                 strSubGroupMembers = member.SubGroup
-                                StoreEffecivePermissionFOLDERFILE(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "", "", "", "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, False, accountType)
+                                StoreEffectivePermissionForUserOLEDB(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "", "", "", "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, False, accountType)
                             Next
 
                         Else
-                            StoreEffecivePermissionFOLDERFILE(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "", "", "", "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, False, accountType)
+                            StoreEffectivePermissionForUserOLEDB(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "", "", "", "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, False, accountType)
                         End If
 
                     End If
@@ -223,10 +223,10 @@ Partial Public Class BuiltinReports
                                 strMembers = member.Members
                                 strUserName = member.Type
                                 strSubGroupMembers = member.SubGroup
-                                StoreEffecivePermissionFOLDERFILE(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "Full control", "", "", "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, False, accountType)
+                                StoreEffectivePermissionForUserOLEDB(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "Full control", "", "", "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, False, accountType)
                             Next
                         Else
-                            StoreEffecivePermissionFOLDERFILE(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "Full control", "", "", "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, False, accountType)
+                            StoreEffectivePermissionForUserOLEDB(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "Full control", "", "", "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, False, accountType)
 
                         End If
 
@@ -236,10 +236,10 @@ Partial Public Class BuiltinReports
                                 strMembers = member.Members
                                 strUserName = member.Type
                                 strSubGroupMembers = member.SubGroup
-                                StoreEffecivePermissionFOLDERFILE(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, sb.ToString(), "", "", "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, False, accountType)
+                                StoreEffectivePermissionForUserOLEDB(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, sb.ToString(), "", "", "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, False, accountType)
                             Next
                         Else
-                            StoreEffecivePermissionFOLDERFILE(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, sb.ToString(), "", "", "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, False, accountType)
+                            StoreEffectivePermissionForUserOLEDB(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, sb.ToString(), "", "", "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, False, accountType)
                         End If
 
                     End If
@@ -251,10 +251,10 @@ Partial Public Class BuiltinReports
                                 strMembers = member.Members
                                 strUserName = member.Type
                                 strSubGroupMembers = member.SubGroup
-                                StoreEffecivePermissionFOLDERFILEAccess(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "", "", "", accountType, "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, membersList)
+                                StoreEffectivePermissionForUser(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "", "", "", accountType, "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, membersList)
                             Next
                         Else
-                            StoreEffecivePermissionFOLDERFILEAccess(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "", "", "", accountType, "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, membersList)
+                            StoreEffectivePermissionForUser(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "", "", "", accountType, "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, membersList)
                         End If
 
                     End If
@@ -264,10 +264,10 @@ Partial Public Class BuiltinReports
                                 strMembers = member.Members
                                 strUserName = member.Type
                                 strSubGroupMembers = member.SubGroup
-                                StoreEffecivePermissionFOLDERFILEAccess(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "Full control", "", "", accountType, "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, membersList)
+                                StoreEffectivePermissionForUser(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "Full control", "", "", accountType, "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, membersList)
                             Next
                         Else
-                            StoreEffecivePermissionFOLDERFILEAccess(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "Full control", "", "", accountType, "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, membersList)
+                            StoreEffectivePermissionForUser(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "Full control", "", "", accountType, "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, membersList)
                         End If
 
                     Else
@@ -276,10 +276,10 @@ Partial Public Class BuiltinReports
                                 strMembers = member.Members
                                 strUserName = member.Type
                                 strSubGroupMembers = member.SubGroup
-                                StoreEffecivePermissionFOLDERFILEAccess(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, sb.ToString(), "", "", accountType, "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, membersList)
+                                StoreEffectivePermissionForUser(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, sb.ToString(), "", "", accountType, "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, membersList)
                             Next
                         Else
-                            StoreEffecivePermissionFOLDERFILEAccess(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, sb.ToString(), "", "", accountType, "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, membersList)
+                            StoreEffectivePermissionForUser(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, sb.ToString(), "", "", accountType, "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, membersList)
                         End If
 
                     End If

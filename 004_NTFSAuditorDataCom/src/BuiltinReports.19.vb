@@ -291,16 +291,16 @@ Partial Public Class BuiltinReports
                     ' WriteEffectivePermissionsSQLServer takes the status text before the access
                     ' type, the reverse of the Access writer's order. It is given
                     ' lstToWriteEffectivePermission, which is joined and bulk-written below.
-                    WriteEffectivePermissionsSQLServer(m_DatabasePath, AssignedServerName, strShareName, strFolderName, strFolderPath, strAcctFriendlyName, "", "", "", accountStatusOutput, strAccessType, "", "", "", lstToWriteEffectivePermission)
+                    StoreEffectivePermissionForUser(m_DatabasePath, AssignedServerName, strShareName, strFolderName, strFolderPath, strAcctFriendlyName, "", "", "", accountStatusOutput, strAccessType, "", "", "", lstToWriteEffectivePermission)
                 End If
 
                 If IsArrayEmpty(lstEffectivePermission) Then
                     If isNeedtoAdd = False Then
-                        WriteEffectivePermissionsSQLServer(m_DatabasePath, AssignedServerName, strShareName, strFolderName, strFolderPath, strAcctFriendlyName, "Full control", "", "", accountStatusOutput, strAccessType, "", "", "", lstToWriteEffectivePermission)
+                        StoreEffectivePermissionForUser(m_DatabasePath, AssignedServerName, strShareName, strFolderName, strFolderPath, strAcctFriendlyName, "Full control", "", "", accountStatusOutput, strAccessType, "", "", "", lstToWriteEffectivePermission)
                     End If
                 Else
                     If m_ValidAccounts = False Then
-                        WriteEffectivePermissionsSQLServer(m_DatabasePath, AssignedServerName, strShareName, strFolderName, strFolderPath, strAcctFriendlyName, stbrDomainNameAndAccountName.ToString, "", "", accountStatusOutput, strAccessType, "", "", "", lstToWriteEffectivePermission)
+                        StoreEffectivePermissionForUser(m_DatabasePath, AssignedServerName, strShareName, strFolderName, strFolderPath, strAcctFriendlyName, stbrDomainNameAndAccountName.ToString, "", "", accountStatusOutput, strAccessType, "", "", "", lstToWriteEffectivePermission)
                     End If
                 End If
 
@@ -577,7 +577,7 @@ Partial Public Class BuiltinReports
 
                         Else
 
-                            WriteEffectivePermissionsSQLServer(m_DatabasePath, strtServerName, strShareName, strFolderName, strFolderPath, strAcctFriendlyName, "", "", "", strAcctClassName, "Explicitly assigned group", strName, strAccountType, pathType, lstToWriteEffectivePermission)
+                            StoreEffectivePermissionForUser(m_DatabasePath, strtServerName, strShareName, strFolderName, strFolderPath, strAcctFriendlyName, "", "", "", strAcctClassName, "Explicitly assigned group", strName, strAccountType, pathType, lstToWriteEffectivePermission)
 
                         End If
 
@@ -598,7 +598,7 @@ Partial Public Class BuiltinReports
 
                         Else
 
-                            WriteEffectivePermissionsSQLServer(m_DatabasePath, strtServerName, strShareName, strFolderName, strFolderPath, strAcctFriendlyName, "Full control", "", "", strAcctClassName, "Explicitly assigned group", strName, strAccountType, pathType, lstToWriteEffectivePermission)
+                            StoreEffectivePermissionForUser(m_DatabasePath, strtServerName, strShareName, strFolderName, strFolderPath, strAcctFriendlyName, "Full control", "", "", strAcctClassName, "Explicitly assigned group", strName, strAccountType, pathType, lstToWriteEffectivePermission)
 
                         End If
 
@@ -615,7 +615,7 @@ Partial Public Class BuiltinReports
 
                     Else
 
-                        WriteEffectivePermissionsSQLServer(m_DatabasePath, strtServerName, strShareName, strFolderName, strFolderPath, strAcctFriendlyName, stbrDomainNameAndAccountName.ToString(), "", "", strAcctClassName, "Explicitly assigned group", strName, strAccountType, pathType, lstToWriteEffectivePermission)
+                        StoreEffectivePermissionForUser(m_DatabasePath, strtServerName, strShareName, strFolderName, strFolderPath, strAcctFriendlyName, stbrDomainNameAndAccountName.ToString(), "", "", strAcctClassName, "Explicitly assigned group", strName, strAccountType, pathType, lstToWriteEffectivePermission)
 
                     End If
 

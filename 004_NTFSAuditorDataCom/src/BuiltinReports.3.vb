@@ -86,7 +86,7 @@ Partial Public Class BuiltinReports
         Dim blnExists As Boolean = False
         Dim blnIsLocalBinding As Boolean
         Dim blnIsconnect As Boolean
-        Dim ConMGRConnectionStatus As ConMGRConstants.ConMGRConnectionStatusEnum
+        Dim ConMGRConnectionStatus As mVariables.ConMGRConnectionStatusEnum
 
         Try
 
@@ -247,7 +247,7 @@ Partial Public Class BuiltinReports
         Dim blnExists As Boolean = False
         Dim blnIsLocalBinding As Boolean
         Dim blnIsconnect As Boolean
-        Dim ConMGRConnectionStatus As ConMGRConstants.ConMGRConnectionStatusEnum
+        Dim ConMGRConnectionStatus As mVariables.ConMGRConnectionStatusEnum
         Try
 
             Dim strlevel() As String

@@ -306,7 +306,7 @@ Partial Public Class BuiltinReports
                     If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
                         ' When this holds, a row with blank permission text is written in addition
                         ' to the row from the check below, so one SID can yield two rows.
-                        If boolArrElemntIsFull(strSplitterNI) Then
+                        If IsFullControlPermission(strSplitterNI) Then
                             If objEffective.Count > 0 Then
                                 For Each suBmember In objEffective
                                     ' Members, Type and SubGroup are late-bound on Object items
@@ -315,10 +315,10 @@ Partial Public Class BuiltinReports
                                     dataTableMembers = suBmember.Members
                                     DtypeForGrpobtained = suBmember.Type
                                     ObjSubgrp = suBmember.SubGroup
-                                    storeMemberInfoFile(OutputFolderPath, AssignedServerName, strObject, strServer, strSharePath, DoaminName, "", "", "", "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, False, "")
+                                    StoreEffectivePermissionForUserOLEDB(OutputFolderPath, AssignedServerName, strObject, strServer, strSharePath, DoaminName, "", "", "", "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, False, "")
                                 Next
                             Else
-                                storeMemberInfoFile(OutputFolderPath, AssignedServerName, strObject, strServer, strSharePath, DoaminName, "", "", "", "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, False, "")
+                                StoreEffectivePermissionForUserOLEDB(OutputFolderPath, AssignedServerName, strObject, strServer, strSharePath, DoaminName, "", "", "", "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, False, "")
                             End If
                         End If
                         If IsFullControlPermission(strSplitterNI) Then
@@ -327,10 +327,10 @@ Partial Public Class BuiltinReports
                                     dataTableMembers = suBmember.Members
                                     DtypeForGrpobtained = suBmember.Type
                                     ObjSubgrp = suBmember.SubGroup
-                                    storeMemberInfoFile(OutputFolderPath, AssignedServerName, strObject, strServer, strSharePath, DoaminName, "Full control", "", "", "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, False, "")
+                                    StoreEffectivePermissionForUserOLEDB(OutputFolderPath, AssignedServerName, strObject, strServer, strSharePath, DoaminName, "Full control", "", "", "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, False, "")
                                 Next
                             Else
-                                storeMemberInfoFile(OutputFolderPath, AssignedServerName, strObject, strServer, strSharePath,
+                                StoreEffectivePermissionForUserOLEDB(OutputFolderPath, AssignedServerName, strObject, strServer, strSharePath,
                                            DoaminName, "Full control", "", "", "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, False, "")
                             End If
                         Else
@@ -340,28 +340,28 @@ Partial Public Class BuiltinReports
                                     DtypeForGrpobtained = suBmember.Type
                                     ObjSubgrp = suBmember.SubGroup
 
-                                    storeMemberInfoFile(OutputFolderPath, AssignedServerName, strObject, strServer, strSharePath,
+                                    StoreEffectivePermissionForUserOLEDB(OutputFolderPath, AssignedServerName, strObject, strServer, strSharePath,
                                                                       DoaminName, MemberList.ToString(), "", "", "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, False, "")
                                 Next
                             Else
-                                storeMemberInfoFile(OutputFolderPath, AssignedServerName, strObject, strServer, strSharePath,
+                                StoreEffectivePermissionForUserOLEDB(OutputFolderPath, AssignedServerName, strObject, strServer, strSharePath,
                                                DoaminName, MemberList.ToString(), "", "", "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, False, "")
                             End If
 
                         End If
                     ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                        If boolArrElemntIsFull(strSplitterNI) Then
+                        If IsFullControlPermission(strSplitterNI) Then
                             If objEffective.Count > 0 Then
                                 For Each suBmember In objEffective
                                     dataTableMembers = suBmember.Members
                                     DtypeForGrpobtained = suBmember.Type
                                     ObjSubgrp = suBmember.SubGroup
 
-                                    subLocationUpdateQuery(OutputFolderPath, AssignedServerName, strObject, strServer,
+                                    StoreEffectivePermissionForUser(OutputFolderPath, AssignedServerName, strObject, strServer,
                                                                              strSharePath, DoaminName, "", "", "", IsGroupOrUser, "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, subRowquery)
                                 Next
                             Else
-                                subLocationUpdateQuery(OutputFolderPath, AssignedServerName, strObject, strServer,
+                                StoreEffectivePermissionForUser(OutputFolderPath, AssignedServerName, strObject, strServer,
                                                                              strSharePath, DoaminName, "", "", "", IsGroupOrUser, "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, subRowquery)
                             End If
                         End If
@@ -371,11 +371,11 @@ Partial Public Class BuiltinReports
                                     dataTableMembers = suBmember.Members
                                     DtypeForGrpobtained = suBmember.Type
                                     ObjSubgrp = suBmember.SubGroup
-                                    subLocationUpdateQuery(OutputFolderPath, AssignedServerName, strObject, strServer,
+                                    StoreEffectivePermissionForUser(OutputFolderPath, AssignedServerName, strObject, strServer,
                                                                              strSharePath, DoaminName, "Full control", "", "", IsGroupOrUser, "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, subRowquery)
                                 Next
                             Else
-                                subLocationUpdateQuery(OutputFolderPath, AssignedServerName, strObject, strServer,
+                                StoreEffectivePermissionForUser(OutputFolderPath, AssignedServerName, strObject, strServer,
                                                                             strSharePath, DoaminName, "Full control", "", "", IsGroupOrUser, "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, subRowquery)
                             End If
                         Else
@@ -384,11 +384,11 @@ Partial Public Class BuiltinReports
                                     dataTableMembers = suBmember.Members
                                     DtypeForGrpobtained = suBmember.Type
                                     ObjSubgrp = suBmember.SubGroup
-                                    subLocationUpdateQuery(OutputFolderPath, AssignedServerName, strObject, strServer,
+                                    StoreEffectivePermissionForUser(OutputFolderPath, AssignedServerName, strObject, strServer,
                                                                              strSharePath, DoaminName, MemberList.ToString(), "", "", IsGroupOrUser, "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, subRowquery)
                                 Next
                             Else
-                                subLocationUpdateQuery(OutputFolderPath, AssignedServerName, strObject, strServer,
+                                StoreEffectivePermissionForUser(OutputFolderPath, AssignedServerName, strObject, strServer,
                                                                              strSharePath, DoaminName, MemberList.ToString(), "", "", IsGroupOrUser, "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, subRowquery)
                             End If
                         End If

@@ -159,7 +159,7 @@ Partial Public Class BuiltinReports
                                                     ' objectSid arrives as a binary value, and the SID
                                                     ' starts at offset 0 of the byte array.
                                                     objmemberSid = New SecurityIdentifier(CType(objDD, Byte()), 0)
-                                                    GetNameFromSid(objmemberSid, AssignedDomainController, dvntityName, strAccountType0, "")
+                                                    TranslateAccountSid(objmemberSid, AssignedDomainController, dvntityName, strAccountType0, "")
 
                                                     If strAccountType0 = "User" Then
                                                         ' Primary-group members are checked for status by
@@ -328,7 +328,7 @@ Partial Public Class BuiltinReports
                 For Each objResult In objSearch.FindAll
                     For Each objSidValue As Object In objResult.Properties("objectSid")
                         objMemberSid = New SecurityIdentifier(CType(objSidValue, Byte()), 0)
-                        GetNameFromSid(objMemberSid, AssignedDomainController, strEntityName, strAccountType, "")
+                        TranslateAccountSid(objMemberSid, AssignedDomainController, strEntityName, strAccountType, "")
                         If strAccountType = "User" Then
                             GetSamAccountNameFromName(strEntityName, strSamAccountName)
                             If Not String.IsNullOrEmpty(strSamAccountName) Then

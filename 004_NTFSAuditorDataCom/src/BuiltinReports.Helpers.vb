@@ -162,4 +162,55 @@ Partial Public Class BuiltinReports
         End If
     End Sub
 
+    ''' <summary>Adds each right of the "#"-separated strRights (what Full Control stands for) to lstRights.</summary>
+    Private Sub GetFullControlRights(ByVal strRights As String, ByRef lstRights As List(Of String))
+        For Each strRight As String In Split(strRights, PERM_SEPERATOR)
+            If strRight <> "" Then lstRights.Add(strRight)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Queues one effective-permission row for the SQL Server bulk write
+    ''' (WriteBulkEffectivePermissionAsSQLServer): the table and the twelve column values, tab
+    ''' separated, with any ";" (the batch separator) held as Chr(1).
+    ''' </summary>
+    Private Sub StoreEffectivePermissionForUser(ByVal tableName As String, ByVal hostName As String, ByVal shareName As String, ByVal folderName As String, ByVal folderPath As String, ByVal userGroupName As String, ByVal effectivePermissions As String, ByVal extraInfo1 As String, ByVal extraInfo2 As String, ByVal accountType As String, ByVal inheritanceType As String, ByVal members As String, ByVal memberType As String, ByVal subGroupMembers As String, ByRef lstRows As List(Of String))
+        Dim locationPath As String = String.Empty
+        GetLocationPath(folderPath, locationPath, False)
+        Dim arrValues As String() = {tableName, hostName, shareName, folderName, locationPath, userGroupName, effectivePermissions, accountType, inheritanceType, members, memberType, subGroupMembers, folderPath}
+        For index As Integer = 0 To arrValues.Length - 1
+            arrValues(index) = Replace(Replace(If(arrValues(index), String.Empty), ";", Chr(1)), vbTab, " ")
+        Next
+        If lstRows Is Nothing Then lstRows = New List(Of String)
+        lstRows.Add(String.Join(vbTab, arrValues))
+    End Sub
+
+    ''' <summary>
+    ''' Writes the rows queued by StoreEffectivePermissionForUser (joined with ";") into their
+    ''' tables of the SQL Server report database, one parameterised insert per row.
+    ''' </summary>
+    Private Sub WriteBulkEffectivePermissionAsSQLServer(ByVal strDatabase As String, ByVal strRows As String)
+        Dim sqlConn As SqlClient.SqlConnection = Nothing
+        If String.IsNullOrEmpty(strRows) Then Exit Sub
+        Try
+            If HfayH.HYMIw.OpenSQLConnection(sqlConn, ADConnectionManager.GetSQLDBName()) Then
+                For Each strRow As String In strRows.Split(";"c)
+                    Dim arrValues As String() = strRow.Split(CChar(vbTab))
+                    If arrValues.Length < 13 Then Continue For
+                    For index As Integer = 0 To arrValues.Length - 1
+                        arrValues(index) = arrValues(index).Replace(Chr(1), ";")
+                    Next
+                    Using sqlCmd As New SqlClient.SqlCommand("Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & arrValues(0) & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Effective Permissions],[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) values (@p0,@p1,@p2,@p3,@p4,@p5,@p6,@p7,@p8,@p9,@p10,@p11)", sqlConn)
+                        AddTextParameters(sqlCmd, arrValues.Skip(1).Take(12).ToArray())
+                        sqlCmd.ExecuteNonQuery()
+                    End Using
+                Next
+            End If
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "WriteBulkEffectivePermissionAsSQLServer")
+        Finally
+            HfayH.HYMIw.CloseSQLConnection(sqlConn, True)
+        End Try
+    End Sub
+
 End Class
