@@ -561,7 +561,7 @@ Partial Public Class BuiltinReports
                     End If
                     StoreFolderProperties(MainTable, strHostName, strTrimDirFolderName & " <" & strErrorDesc & "> ", strDirFolderName & " <" & strErrorDesc & "> ", strCurrentFolder & " <" & strErrorDesc & "> ", strDirEnvironment, "", strAccountName, True)
 
-                    SaveSOXPermissionDetails(mstrTableName2, strHostName, strTrimDirFolderName & " <" & strErrorDesc & "> ", strDirFolderName & " <" & strErrorDesc & "> ", strCurrentFolder & " <" & strErrorDesc & "> ", strAccountName, strobjectManagerDN, strManagerUserDn, strGetGroupManger, strErrorDetails, "", "", "", "", "", "", "", True, "")
+                    StoreACEDetailsForSecurityVulnerabilities(mstrTableName2, strHostName, strTrimDirFolderName & " <" & strErrorDesc & "> ", strDirFolderName & " <" & strErrorDesc & "> ", strCurrentFolder & " <" & strErrorDesc & "> ", strAccountName, strobjectManagerDN, strManagerUserDn, strGetGroupManger, strErrorDetails, "", "", "", "", "", "", "", True, "")
                 End If
             End If
 

@@ -171,7 +171,7 @@ Partial Public Class BuiltinReports
                 ' In error rows each name gets the message appended as " <message> ". The last
                 ' argument True marks the row as an error row.
                 StoreFolderProperties(MainTable, strFilePath, strShareFolderName & " " & "<" & strErrorMessage & ">" & " ", strShareName & " " & "<" & strErrorMessage & ">" & " ", strSubFolderPath & " " & "<" & strErrorMessage & ">" & " ", str, "", PerType, True)
-                VulnerabilitiesListMainFolderForBrokenInheritance(strMainTableName, strFilePath, strShareFolderName & " " & "<" & strErrorMessage & ">" & " ", strShareName & " " & "<" & strErrorMessage & ">" & " ", strSubFolderPath & " " & "<" & strErrorMessage & ">" & " ", PerType, strACEPermission, strIsInherited, strApplyTo, strACEType, "", "", "", "", "", "", strSitePath, True, "")
+                StoreACEDetailsForSecurityVulnerabilities(strMainTableName, strFilePath, strShareFolderName & " " & "<" & strErrorMessage & ">" & " ", strShareName & " " & "<" & strErrorMessage & ">" & " ", strSubFolderPath & " " & "<" & strErrorMessage & ">" & " ", PerType, strACEPermission, strIsInherited, strApplyTo, strACEType, "", "", "", "", "", "", strSitePath, True, "")
             End If
         Finally
             objDACL = Nothing : objAuthRules = Nothing
@@ -409,13 +409,13 @@ Partial Public Class BuiltinReports
                                 SubGroupMembers = objMemGroupDetails.Members
                                 memberType = objMemGroupDetails.Type
                                 subGroup = objMemGroupDetails.SubGroup
-                                VulnerabilitiesListMainFolderForBrokenInheritance(strMainTableName, AssignedServerName, strRootShareName, strShareFolderName, strSubFolderPath, strUserName, sb.ToString(), strIsInherited, strApplyTo, strACEPermission, strACEType, strMemberType, sbAllowedPermission.ToString(), SubGroupMembers.ToString(), memberType.ToString(), subGroup.ToString(), strSitePath, False, "")
+                                StoreACEDetailsForSecurityVulnerabilities(strMainTableName, AssignedServerName, strRootShareName, strShareFolderName, strSubFolderPath, strUserName, sb.ToString(), strIsInherited, strApplyTo, strACEPermission, strACEType, strMemberType, sbAllowedPermission.ToString(), SubGroupMembers.ToString(), memberType.ToString(), subGroup.ToString(), strSitePath, False, "")
                             Next
                         Else
-                            VulnerabilitiesListMainFolderForBrokenInheritance(strMainTableName, AssignedServerName, strRootShareName, strShareFolderName, strSubFolderPath, strUserName, sb.ToString(), strIsInherited, strApplyTo, strACEPermission, strACEType, strMemberType, sbAllowedPermission.ToString(), SubGroupMembers.ToString(), memberType.ToString(), subGroup.ToString(), strSitePath, False, "")
+                            StoreACEDetailsForSecurityVulnerabilities(strMainTableName, AssignedServerName, strRootShareName, strShareFolderName, strSubFolderPath, strUserName, sb.ToString(), strIsInherited, strApplyTo, strACEPermission, strACEType, strMemberType, sbAllowedPermission.ToString(), SubGroupMembers.ToString(), memberType.ToString(), subGroup.ToString(), strSitePath, False, "")
                         End If
                     Else
-                        VulnerabilitiesListMainFolderForBrokenInheritance(strMainTableName, AssignedServerName, strRootShareName, strShareFolderName, strSubFolderPath, strUserName, sb.ToString(), strIsInherited, strApplyTo, strACEPermission, strACEType, strMemberType, sbAllowedPermission.ToString(), SubGroupMembers.ToString(), memberType.ToString(), subGroup.ToString(), strSitePath, False, "")
+                        StoreACEDetailsForSecurityVulnerabilities(strMainTableName, AssignedServerName, strRootShareName, strShareFolderName, strSubFolderPath, strUserName, sb.ToString(), strIsInherited, strApplyTo, strACEPermission, strACEType, strMemberType, sbAllowedPermission.ToString(), SubGroupMembers.ToString(), memberType.ToString(), subGroup.ToString(), strSitePath, False, "")
                     End If
                     ' These are reset per rule so that member values do not carry over into the
                     ' next rule's row.

@@ -104,7 +104,7 @@ Partial Public Class BuiltinReports
                     ' The same message is appended to the folder, server path and path columns.
                     ' The final True marks both rows as error rows.
                     StoreFolderProperties(Me.MainTable, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strDomainController, "", strTrustee, True)
-                    WriteToReportSubTable(MtFKiZ, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strTrustee, strAccessRights, strIsInherited, strApplyTo, strAccountType,
+                    StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strTrustee, strAccessRights, strIsInherited, strApplyTo, strAccountType,
                                                   "", "", "", "", "", "",
                                                   strScannedFolders, True, "")
                 End If
@@ -282,7 +282,7 @@ Partial Public Class BuiltinReports
                     ' The server column comes from AssignedServerName, taken from this path at the
                     ' top of the method. The folder column comes from strShareUNCPath, not from
                     ' strFolderName.
-                    WriteToReportSubTable(MtFKiZ, AssignedServerName,
+                    StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName,
                                                       strVulnerabilitiesFolder,
                                                         strShareServerPath, strPathName, strTrustee, objAccessMask.ToString(), strCsvIsInherited, strApplyDetails, strVulnerabilitiesDomain, strCsvPrivilege, strCsvUserNames, objAccessDetails.ToString(), strCsvFullNames.ToString(), strCsvEmpTitles.ToString(), strCsvDescriptions.ToString(), strReportFolderPath, False, "")
 
@@ -737,7 +737,7 @@ Skip_dir:
                         End If
                     End If
                     StoreFolderProperties(Me.MainTable, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strDomainController, "", strTrustee, True)
-                    WriteToReportSubTable(MtFKiZ, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strTrustee, strAccessRights, strIsInherited, strApplyTo, strAccountType,
+                    StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strTrustee, strAccessRights, strIsInherited, strApplyTo, strAccountType,
                                                   "", "", "", "", "", "",
                                                   strScannedFolders, True, "")
                 End If

@@ -177,7 +177,7 @@ Partial Public Class BuiltinReports
                 ' The match ignores case but must be exact, so types such as "Group (Disabled)"
                 ' are not written.
                 If String.Equals(strUserType, "User (Disabled)", StringComparison.InvariantCultureIgnoreCase) Then
-                    ni(MtFKiZ, AssignedServerName, strShareFolderName, strObjectLocation, strObjectPath,
+                    StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strShareFolderName, strObjectLocation, strObjectPath,
             strAccountName, strAccessTypes.ToString, strInherited, strApplyTo, strUserType, strAccessType, strUserGroups, bld.ToString, strDomainControllerName.ToString,
             strGroupAccountInfo.ToString, strMemberOf.ToString, strFileSystemType, False, "")
 
@@ -495,7 +495,7 @@ Partial Public Class BuiltinReports
                     ' column. The final True differs from the normal MainTable write, which passes
                     ' False.
                     StoreFolderProperties(MainTable, strServerName, strShareName & " <" & ErrorInformation & "> ", strUserWithDomain & " <" & ErrorInformation & "> ", strFolderpath & " <" & ErrorInformation & "> ", strFolderacRules, "", strGroupAccountInfo, True)
-                    ni(MtFKiZ, strServerName, strShareName & " <" & ErrorInformation & "> ", strUserWithDomain & " <" & ErrorInformation & "> ", strFolderpath & " <" & ErrorInformation & "> ", strGroupAccountInfo, strUserType, strUserGroups, strApplyTo, strObjectType,
+                    StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, strServerName, strShareName & " <" & ErrorInformation & "> ", strUserWithDomain & " <" & ErrorInformation & "> ", strFolderpath & " <" & ErrorInformation & "> ", strGroupAccountInfo, strUserType, strUserGroups, strApplyTo, strObjectType,
                          "", "", "", "", "", "", strFileSystemType, True, "")
                 End If
             End If

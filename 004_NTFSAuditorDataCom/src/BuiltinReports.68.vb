@@ -298,13 +298,13 @@ Partial Public Class BuiltinReports
                                                 strMembers = member.Members
                                                 strMemberType = member.Type
                                                 subgroupmembers = member.SubGroup
-                                                Call AccessRightsExceptionalInfo(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
+                                                Call StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
                                             Next
                                         Else
-                                            Call AccessRightsExceptionalInfo(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
+                                            Call StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
                                         End If
                                     Else
-                                        Call AccessRightsExceptionalInfo(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
+                                        Call StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
                                     End If
                                 ElseIf ExceptionalPermission.Contains("Delete") = True Or ExceptionalPermission.Contains("Modify") = True Then
                                     If IncludeMember = True Then
@@ -313,13 +313,13 @@ Partial Public Class BuiltinReports
                                                 strMembers = member.Members
                                                 strMemberType = member.Type
                                                 subgroupmembers = member.SubGroup
-                                                Call AccessRightsExceptionalInfo(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
+                                                Call StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
                                             Next
                                         Else
-                                            Call AccessRightsExceptionalInfo(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
+                                            Call StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
                                         End If
                                     Else
-                                        Call AccessRightsExceptionalInfo(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
+                                        Call StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
                                     End If
                                 End If
                                 Exit For
@@ -333,13 +333,13 @@ Partial Public Class BuiltinReports
                                         strMembers = member.Members
                                         strMemberType = member.Type
                                         subgroupmembers = member.SubGroup
-                                        Call AccessRightsExceptionalInfo(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
+                                        Call StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
                                     Next
                                 Else
-                                    Call AccessRightsExceptionalInfo(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
+                                    Call StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
                                 End If
                             Else
-                                Call AccessRightsExceptionalInfo(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
+                                Call StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
                             End If
                         ElseIf ExceptionalPermission.Contains("Delete") = True Or ExceptionalPermission.Contains("Modify") = True Then
                             If IncludeMember = True Then
@@ -348,13 +348,13 @@ Partial Public Class BuiltinReports
                                         strMembers = member.Members
                                         strMemberType = member.Type
                                         subgroupmembers = member.SubGroup
-                                        Call AccessRightsExceptionalInfo(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
+                                        Call StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
                                     Next
                                 Else
-                                    Call AccessRightsExceptionalInfo(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
+                                    Call StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
                                 End If
                             Else
-                                Call AccessRightsExceptionalInfo(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
+                                Call StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
                             End If
                         End If
                     End If

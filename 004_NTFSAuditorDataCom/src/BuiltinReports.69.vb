@@ -131,7 +131,7 @@ Partial Public Class BuiltinReports
 
                     StoreFolderProperties(MainTable, strStartPath, strshareName & " <" & ExceptionMessage & "> ", strsharedfolder & " <" & ExceptionMessage & "> ", strValidatePath & " <" & ExceptionMessage & "> ", strExecutableFileStatus, "", strAccountName, True)
 
-                    InsertDenyAccessInSummary(strMyTargetTable2, strStartPath, strshareName & " <" & ExceptionMessage & "> ", strsharedfolder & " <" & ExceptionMessage & "> ", strValidatePath & " <" & ExceptionMessage & "> ", strAccountName, strObjectType, strAccountStatus, strAccountDomain, strPermission, "", "", "", "", "", "", strFileAuditStatus, True, "")
+                    StoreACEDetailsForSecurityVulnerabilities(strMyTargetTable2, strStartPath, strshareName & " <" & ExceptionMessage & "> ", strsharedfolder & " <" & ExceptionMessage & "> ", strValidatePath & " <" & ExceptionMessage & "> ", strAccountName, strObjectType, strAccountStatus, strAccountDomain, strPermission, "", "", "", "", "", "", strFileAuditStatus, True, "")
                 End If
             End If
             ' This clears the Err object so a stale number cannot reach later Err.Number checks
@@ -421,14 +421,14 @@ Partial Public Class BuiltinReports
                                             strDistinguishednameMember = objMember.Members
                                             strSubMemberType = objMember.Type
                                             strSubGroupMember = objMember.SubGroup
-                                            InsertDenyAccessInSummary(strMyTargetTable2, AssignedServerName, strShareFolderName, strsharedfolder, strValidatePath, strActualAccountName, mystringbuilder1.ToString(), strIsInheritedFrom, strApplyTo, strObjectType, strPermission, strInheritFrom, mystringbuilder2.ToString(), strDistinguishednameMember.ToString(), strSubMemberType.ToString(), strSubGroupMember.ToString(), strContainerPath, False, "")
+                                            StoreACEDetailsForSecurityVulnerabilities(strMyTargetTable2, AssignedServerName, strShareFolderName, strsharedfolder, strValidatePath, strActualAccountName, mystringbuilder1.ToString(), strIsInheritedFrom, strApplyTo, strObjectType, strPermission, strInheritFrom, mystringbuilder2.ToString(), strDistinguishednameMember.ToString(), strSubMemberType.ToString(), strSubGroupMember.ToString(), strContainerPath, False, "")
                                         Next
                                     Else
-                                        InsertDenyAccessInSummary(strMyTargetTable2, AssignedServerName, strShareFolderName, strsharedfolder, strValidatePath, strActualAccountName, mystringbuilder1.ToString(), strIsInheritedFrom, strApplyTo, strObjectType, strPermission, strInheritFrom, mystringbuilder2.ToString(), strDistinguishednameMember.ToString(), strSubMemberType.ToString(), strSubGroupMember.ToString(), strContainerPath, False, "")
+                                        StoreACEDetailsForSecurityVulnerabilities(strMyTargetTable2, AssignedServerName, strShareFolderName, strsharedfolder, strValidatePath, strActualAccountName, mystringbuilder1.ToString(), strIsInheritedFrom, strApplyTo, strObjectType, strPermission, strInheritFrom, mystringbuilder2.ToString(), strDistinguishednameMember.ToString(), strSubMemberType.ToString(), strSubGroupMember.ToString(), strContainerPath, False, "")
                                     End If
 
                                 Else
-                                    InsertDenyAccessInSummary(strMyTargetTable2, AssignedServerName, strShareFolderName, strsharedfolder, strValidatePath, strActualAccountName, mystringbuilder1.ToString(), strIsInheritedFrom, strApplyTo, strObjectType, strPermission, strInheritFrom, mystringbuilder2.ToString(), strDistinguishednameMember.ToString(), strSubMemberType.ToString(), strSubGroupMember.ToString(), strContainerPath, False, "")
+                                    StoreACEDetailsForSecurityVulnerabilities(strMyTargetTable2, AssignedServerName, strShareFolderName, strsharedfolder, strValidatePath, strActualAccountName, mystringbuilder1.ToString(), strIsInheritedFrom, strApplyTo, strObjectType, strPermission, strInheritFrom, mystringbuilder2.ToString(), strDistinguishednameMember.ToString(), strSubMemberType.ToString(), strSubGroupMember.ToString(), strContainerPath, False, "")
 
                                 End If
                                 Exit For
@@ -441,15 +441,15 @@ Partial Public Class BuiltinReports
                                     strDistinguishednameMember = objMember.Members
                                     strSubMemberType = objMember.Type
                                     strSubGroupMember = objMember.SubGroup
-                                    InsertDenyAccessInSummary(strMyTargetTable2, AssignedServerName, strShareFolderName, strsharedfolder, strValidatePath, strActualAccountName, mystringbuilder1.ToString(), strIsInheritedFrom, strApplyTo, strObjectType, strPermission, strInheritFrom, mystringbuilder2.ToString(), strDistinguishednameMember.ToString(), strSubMemberType.ToString(), strSubGroupMember.ToString(), strContainerPath, False, "")
+                                    StoreACEDetailsForSecurityVulnerabilities(strMyTargetTable2, AssignedServerName, strShareFolderName, strsharedfolder, strValidatePath, strActualAccountName, mystringbuilder1.ToString(), strIsInheritedFrom, strApplyTo, strObjectType, strPermission, strInheritFrom, mystringbuilder2.ToString(), strDistinguishednameMember.ToString(), strSubMemberType.ToString(), strSubGroupMember.ToString(), strContainerPath, False, "")
 
                                 Next
                             Else
-                                InsertDenyAccessInSummary(strMyTargetTable2, AssignedServerName, strShareFolderName, strsharedfolder, strValidatePath, strActualAccountName, mystringbuilder1.ToString(), strIsInheritedFrom, strApplyTo, strObjectType, strPermission, strInheritFrom, mystringbuilder2.ToString(), strDistinguishednameMember.ToString(), strSubMemberType.ToString(), strSubGroupMember.ToString(), strContainerPath, False, "")
+                                StoreACEDetailsForSecurityVulnerabilities(strMyTargetTable2, AssignedServerName, strShareFolderName, strsharedfolder, strValidatePath, strActualAccountName, mystringbuilder1.ToString(), strIsInheritedFrom, strApplyTo, strObjectType, strPermission, strInheritFrom, mystringbuilder2.ToString(), strDistinguishednameMember.ToString(), strSubMemberType.ToString(), strSubGroupMember.ToString(), strContainerPath, False, "")
 
                             End If
                         Else
-                            InsertDenyAccessInSummary(strMyTargetTable2, AssignedServerName, strShareFolderName, strsharedfolder, strValidatePath, strActualAccountName, mystringbuilder1.ToString(), strIsInheritedFrom, strApplyTo, strObjectType, strPermission, strInheritFrom, mystringbuilder2.ToString(), strDistinguishednameMember.ToString(), strSubMemberType.ToString(), strSubGroupMember.ToString(), strContainerPath, False, "")
+                            StoreACEDetailsForSecurityVulnerabilities(strMyTargetTable2, AssignedServerName, strShareFolderName, strsharedfolder, strValidatePath, strActualAccountName, mystringbuilder1.ToString(), strIsInheritedFrom, strApplyTo, strObjectType, strPermission, strInheritFrom, mystringbuilder2.ToString(), strDistinguishednameMember.ToString(), strSubMemberType.ToString(), strSubGroupMember.ToString(), strContainerPath, False, "")
                         End If
                     End If
 

@@ -346,7 +346,7 @@ Partial Public Class BuiltinReports
                 ' The message is appended in angle brackets to the share, folder and path values
                 ' alike, e.g. "Data <Access denied> ".
                 StoreFolderProperties(MainTable, strServerName, strShareName & " <" & strErrorMessage & "> ", strFolderName & " <" & strErrorMessage & "> ", strFolderPath & " <" & strErrorMessage & "> ", strOwner, "", strAcaName, True)
-                LogVulnerabilityErrorDetails(strMainTable2, strServerName, strShareName & " <" & strErrorMessage & "> ", strFolderName & " <" & strErrorMessage & "> ", strFolderPath & " <" & strErrorMessage & "> ", strAcaName, strAccessType, strInheritedFrom, strApplyTo, strAccountType, "", "", "", "", "", "", True, "")
+                StoreACEDetailsForSecurityVulnerabilities(strMainTable2, strServerName, strShareName & " <" & strErrorMessage & "> ", strFolderName & " <" & strErrorMessage & "> ", strFolderPath & " <" & strErrorMessage & "> ", strAcaName, strAccessType, strInheritedFrom, strApplyTo, strAccountType, "", "", "", "", "", "", True, "")
             End If
             Return
         Finally
@@ -531,7 +531,7 @@ Partial Public Class BuiltinReports
                         Next
                     End If
 
-                    LogAuditVulnerabilityScan(strMainTable2, AssignedServerName, strShareFolderName2008, strFolderName, strFolderPath, strAccountName, sb.ToString(), strInheritedFrom, strApplyTo, userType, userADDes, strVulnerabilityITEMS, sbPermissiontype.ToString(), strUserperm.ToString(), strWellknownperm.ToString(), additonalInfo.ToString(), strfolderinherit, False, "")
+                    StoreACEDetailsForSecurityVulnerabilities(strMainTable2, AssignedServerName, strShareFolderName2008, strFolderName, strFolderPath, strAccountName, sb.ToString(), strInheritedFrom, strApplyTo, userType, userADDes, strVulnerabilityITEMS, sbPermissiontype.ToString(), strUserperm.ToString(), strWellknownperm.ToString(), additonalInfo.ToString(), strfolderinherit, False, "")
 
                 End If
                 ' These are reset after every rule, whether or not it matched Everyone.

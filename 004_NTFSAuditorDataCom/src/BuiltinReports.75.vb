@@ -561,7 +561,7 @@ Partial Public Class BuiltinReports
                                                                 True)
                 ' The folder error row goes to MainTable and the effective-access error row to
                 ' MtFKiZ, the second table name given for this scan.
-                StoreFolderEffectivePermissionAccessforVulnerabilitiesSQL(MtFKiZ, ShareFolder, strFolderName & " <" & strErrorDescription & "> ", strShareFolder1 & " <" & strErrorDescription & "> ", Path & " <" & strErrorDescription & "> ", strNotInHeritedACEs, convertedDenieAces, strNotInHeritedDeniedAces, strParentPath, ParentFolderName, "", "", "", "", "", "", "", True, "")
+                StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, ShareFolder, strFolderName & " <" & strErrorDescription & "> ", strShareFolder1 & " <" & strErrorDescription & "> ", Path & " <" & strErrorDescription & "> ", strNotInHeritedACEs, convertedDenieAces, strNotInHeritedDeniedAces, strParentPath, ParentFolderName, "", "", "", "", "", "", "", True, "")
             End If
 
         Finally

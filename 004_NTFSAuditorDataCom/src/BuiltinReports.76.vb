@@ -298,15 +298,15 @@ Partial Public Class BuiltinReports
                             memberName = groupMember.Members
                             memberType = groupMember.Type
                             subGroupName = groupMember.SubGroup
-                            ni(MtFKiZ, AssignedServerName, shareName, displayPath, folderPath, accountName, permissionBuilder.ToString, inherited, applyTo, _
+                            StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, shareName, displayPath, folderPath, accountName, permissionBuilder.ToString, inherited, applyTo, _
                                objectTypeText, accessType, accountState, appendBuilder.ToString(), memberName.ToString, memberType.ToString, subGroupName.ToString, permissionText, False, "")
                         Next
                     Else
-                        ni(MtFKiZ, AssignedServerName, shareName, displayPath, folderPath, accountName, permissionBuilder.ToString, inherited, applyTo, _
+                        StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, shareName, displayPath, folderPath, accountName, permissionBuilder.ToString, inherited, applyTo, _
                            objectTypeText, accessType, accountState, appendBuilder.ToString(), memberName.ToString, memberType.ToString, subGroupName.ToString, permissionText, False, "")
                     End If
                 Else
-                    ni(MtFKiZ, AssignedServerName, shareName, displayPath, folderPath, accountName, permissionBuilder.ToString, inherited, applyTo, _
+                    StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, shareName, displayPath, folderPath, accountName, permissionBuilder.ToString, inherited, applyTo, _
                        objectTypeText, accessType, accountState, appendBuilder.ToString(), memberName.ToString, memberType.ToString, subGroupName.ToString, permissionText, False, "")
                 End If
                 ef.Clear()

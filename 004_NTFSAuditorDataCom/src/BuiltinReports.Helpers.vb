@@ -1,3 +1,4 @@
+Imports System.Data.OleDb
 Partial Public Class BuiltinReports
 
     ''' <summary>
@@ -212,5 +213,51 @@ Partial Public Class BuiltinReports
             HfayH.HYMIw.CloseSQLConnection(sqlConn, True)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Writes one security-vulnerability row: host, share, folder, the folder path as shown
+    ''' (shortened past 240 characters for Access when blnFullPath is set), account, rights,
+    ''' inherited, applies-to, account and access type and the six detail columns, in the table's
+    ''' column order.
+    ''' </summary>
+    Private Function StoreACEDetailsForSecurityVulnerabilities(ByVal strTableName As String, ByVal strHostName As String, ByVal strShareName As String, ByVal strFolderName As String, ByVal strFolderPath As String, ByVal strAccountName As String, ByVal strRights As String, ByVal strInherited As String, ByVal strApplyTo As String, ByVal strAccountType As String, ByVal strAccessType As String, ByVal strDetail1 As String, ByVal strDetail2 As String, ByVal strDetail3 As String, ByVal strDetail4 As String, ByVal strDetail5 As String, ByVal strDetail6 As String, ByVal blnFullPath As Boolean, Optional ByVal strExtraInfo As String = "") As Boolean
+        Dim strLocationPath As String = String.Empty
+        Dim blnStored As Boolean = False
+        Try
+            GetLocationPath(strFolderPath, strLocationPath, blnFullPath)
+            Dim arrValues As String() = {strHostName, strShareName, strFolderName, strLocationPath, strAccountName, strRights, strInherited, strApplyTo, strAccountType, strAccessType, strDetail1, strDetail2, strDetail3, strDetail4, strDetail5, strDetail6}
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                If blnFullPath AndAlso strLocationPath.Length > 240 Then arrValues(3) = CreateTrimmedPath(strLocationPath)
+                Dim Conn As OleDbConnection = Nothing
+                Try
+                    If HfayH.HYMIw.OpenOLEDBConnection(Conn, CurrentPath(DatabaseName)) Then
+                        Using MDBcmd As New OleDbCommand("INSERT INTO " & strTableName & " VALUES (?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?)", Conn)
+                            AddTextParameters(MDBcmd, arrValues)
+                            MDBcmd.ExecuteNonQuery()
+                            blnStored = True
+                        End Using
+                    End If
+                Finally
+                    HfayH.HYMIw.CloseOLEDBConnection(Conn)
+                End Try
+            Else
+                Dim sqlConn As SqlClient.SqlConnection = Nothing
+                Try
+                    If HfayH.HYMIw.OpenSQLConnection(sqlConn, ADConnectionManager.GetSQLDBName()) Then
+                        Using sqlCmd As New SqlClient.SqlCommand("INSERT INTO [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & " VALUES (@p0,@p1,@p2,@p3,@p4,@p5,@p6,@p7,@p8,@p9,@p10,@p11,@p12,@p13,@p14,@p15)", sqlConn)
+                            AddTextParameters(sqlCmd, arrValues)
+                            sqlCmd.ExecuteNonQuery()
+                            blnStored = True
+                        End Using
+                    End If
+                Finally
+                    HfayH.HYMIw.CloseSQLConnection(sqlConn, True)
+                End Try
+            End If
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "StoreACEDetailsForSecurityVulnerabilities")
+        End Try
+        Return blnStored
+    End Function
 
 End Class
