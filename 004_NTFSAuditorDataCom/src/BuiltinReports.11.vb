@@ -74,9 +74,9 @@ Partial Public Class BuiltinReports
                         ' Audit reports go through ji with the domain name; search reports go
                         ' through kv, which takes no domain.
                         If IsSearchReport = False Then
-                            Call ji(StrServerName, objFile, lbhidesamperm, StrDomainName)
+                            Call GetFileObjectPermission(StrServerName, objFile, lbhidesamperm, StrDomainName)
                         Else
-                            Call kv(StrServerName, objFile, lbhidesamperm)
+                            Call GetFileListedAuditPermission(StrServerName, objFile, lbhidesamperm)
                         End If
                     End If
                 End If
@@ -149,9 +149,9 @@ Partial Public Class BuiltinReports
                         Call ShowDetailedProgressTrack(ep, subdirectory, "", False, False)
 
                         If IsSearchReport = False Then
-                            Call ji(StrServerName, subdirectory, lbhidesamperm, StrDomainName)
+                            Call GetFileObjectPermission(StrServerName, subdirectory, lbhidesamperm, StrDomainName)
                         Else
-                            Call kv(StrServerName, subdirectory, lbhidesamperm)
+                            Call GetFileListedAuditPermission(StrServerName, subdirectory, lbhidesamperm)
                         End If
 
                         'if the Enumeratesubfolder option is checked then again the same file should be enumerate to fetch the same files permission.
@@ -176,9 +176,9 @@ Partial Public Class BuiltinReports
                                             Call ShowDetailedProgressTrack(ep, subentry, "", False, False)
 
                                             If IsSearchReport = False Then
-                                                Call ji(StrServerName, subentry, lbhidesamperm, StrDomainName)
+                                                Call GetFileObjectPermission(StrServerName, subentry, lbhidesamperm, StrDomainName)
                                             Else
-                                                Call kv(StrServerName, subentry, lbhidesamperm)
+                                                Call GetFileListedAuditPermission(StrServerName, subentry, lbhidesamperm)
                                             End If
                                         End If
                                     End If

@@ -310,7 +310,7 @@ Partial Public Class BuiltinReports
 
             'Blank ID Row data
             If Not IsNothing(objEffectivePermission) Then
-                kv(objEffectivePermission.ServerName, objEffectivePermission.FolderName, objEffectivePermission.blnHidePerm)
+                GetFileListedAuditPermission(objEffectivePermission.ServerName, objEffectivePermission.FolderName, objEffectivePermission.blnHidePerm)
 
             End If
 

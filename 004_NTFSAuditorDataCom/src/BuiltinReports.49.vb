@@ -38,7 +38,7 @@ Partial Public Class BuiltinReports
             dirSecurity = Directory.GetAccessControl(objectPath, AccessControlSections.Audit Or AccessControlSections.Owner)
             auditRules = dirSecurity.GetAuditRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
 
-            Call ir(dirSecurity, sourceName, ownerName)
+            Call GetFolderOwner(dirSecurity, sourceName, ownerName)
 
             shareName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             ' Keeps only the last segment, so "srv\data" becomes "data".

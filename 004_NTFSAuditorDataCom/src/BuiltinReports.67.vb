@@ -446,7 +446,7 @@ Partial Public Class BuiltinReports
             Else
                 acRules = aclObjectSecurity.GetAccessRules(True, True, GetType(Security.Principal.SecurityIdentifier))
             End If
-            ir(aclObjectSecurity, strServerName, strFolderacRules)
+            GetFolderOwner(aclObjectSecurity, strServerName, strFolderacRules)
             ' In a non-interactive run the path is written before the database write, so the last
             ' path in the status file is the folder being worked on.
             If IsInteractive = "N" Then

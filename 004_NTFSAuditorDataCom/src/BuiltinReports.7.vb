@@ -172,11 +172,11 @@ Partial Public Class BuiltinReports
                         ' so OJLnm always receives Nothing for it.
                         If (fromServer) Then  'This part of code will be called only while scanning folders from Server.
 
-                            OJLnm(strPath, blnDomain, accessRule.IdentityReference.Value, accessRule.AccessControlType.ToString(), strGorUname, accountSid.Value, NTFSSecurityManagementSuiteCommon.mGlob.BoolToString(0), (strPermission + " *"), NTFSSecurityManagementSuiteCommon.mGlob.BoolToString(IsInheritedFileKT(strPath, accessRule)), objSid, inheritedFrom, strTable, , , lBatchno)
+                            OJLnm(strPath, blnDomain, accessRule.IdentityReference.Value, accessRule.AccessControlType.ToString(), strGorUname, accountSid.Value, BoolToString(0), (strPermission + " *"), BoolToString(IsInheritedFileKT(strPath, accessRule)), objSid, inheritedFrom, strTable, , , lBatchno)
 
                         Else  'This part of code will be called only while scanning folders from Explorer.
 
-                            OJLnm(strPath, blnDomain, accessRule.IdentityReference.Value, accessRule.AccessControlType.ToString(), strGorUname, accountSid.Value, NTFSSecurityManagementSuiteCommon.mGlob.BoolToString(0), (strPermission + " *"), NTFSSecurityManagementSuiteCommon.mGlob.BoolToString(IsInheritedFileKT(strPath, accessRule)), objSid, inheritedFrom, , , , lBatchno)
+                            OJLnm(strPath, blnDomain, accessRule.IdentityReference.Value, accessRule.AccessControlType.ToString(), strGorUname, accountSid.Value, BoolToString(0), (strPermission + " *"), BoolToString(IsInheritedFileKT(strPath, accessRule)), objSid, inheritedFrom, , , , lBatchno)
                         End If
                         ' Only the first matching rule is recorded, even if the account has
                         ' several entries on the file.
@@ -225,7 +225,7 @@ Partial Public Class BuiltinReports
 
                     Dim memberInfo As GroupMemeberInfo
                     For Each memberInfo In gg
-                        If lv3iA() Then
+                        If KwjSK() Then
 
                             ' While eg has no rows, blnCached is never set and stays False, so
                             ' every member is resolved through GetMemberInformation.
@@ -253,7 +253,7 @@ Partial Public Class BuiltinReports
                                 For intRow = 0 To memberRows.Length - 1
                                     ' Cached rows hand their columns 2, 3 and 4 to CRpFLZ, so eg
                                     ' must keep those three columns at those positions.
-                                    CRpFLZ(memberRows(intRow).Item(2), memberRows(intRow).Item(3), memberRows(intRow).Item(4))
+                                    WriteGroupMembersToList(memberRows(intRow).Item(2), memberRows(intRow).Item(3), memberRows(intRow).Item(4))
                                 Next
                             Else
                                 norUMZ = memberInfo.strSidValue
@@ -412,7 +412,7 @@ Partial Public Class BuiltinReports
                 ' not read its permissions; that lands in the same catch.
                 folderSecurity = Directory.GetAccessControl(strFolderPath)
 
-                ir(folderSecurity, strServerName, strPermissionInfo)
+                GetFolderOwner(folderSecurity, strServerName, strPermissionInfo)
 
                 If (IsInteractive = "N") Then
                     ValidatorInfo.OpenStream.WriteLine(strFolderPath)
@@ -533,7 +533,7 @@ Partial Public Class BuiltinReports
 
                 folderSecurity = Directory.GetAccessControl(strFolderPath)
 
-                ir(folderSecurity, strServerName, strPermissionInfo)
+                GetFolderOwner(folderSecurity, strServerName, strPermissionInfo)
 
                 If (IsInteractive = "N") Then
                     ValidatorInfo.OpenStream.WriteLine(strFolderPath)
@@ -1016,7 +1016,7 @@ Partial Public Class BuiltinReports
                 folderSecurity = Directory.GetAccessControl(strFolderPath)
 
 
-                ir(folderSecurity, strServerName, strPermissionInfo)
+                GetFolderOwner(folderSecurity, strServerName, strPermissionInfo)
 
 
             Catch ex As Exception
@@ -1163,11 +1163,11 @@ Partial Public Class BuiltinReports
                         ' always Nothing here.
                         If (fromServer) Then  'This part of code will be called only while scanning folders from Server.
 
-                            OJLnm(strPath, blnDomain, accessRule.IdentityReference.Value, accessRule.AccessControlType.ToString(), strGorUname, accountSid.Value, NTFSSecurityManagementSuiteCommon.mGlob.BoolToString(0), (strPermission + " *"), NTFSSecurityManagementSuiteCommon.mGlob.BoolToString(IsInheritedFileKT(strPath, accessRule)), objSid, inheritedFrom, strTable, , , lBatchno)
+                            OJLnm(strPath, blnDomain, accessRule.IdentityReference.Value, accessRule.AccessControlType.ToString(), strGorUname, accountSid.Value, BoolToString(0), (strPermission + " *"), BoolToString(IsInheritedFileKT(strPath, accessRule)), objSid, inheritedFrom, strTable, , , lBatchno)
 
                         Else  'This part of code will be called only while scanning folders from Explorer.
 
-                            OJLnm(strPath, blnDomain, accessRule.IdentityReference.Value, accessRule.AccessControlType.ToString(), strGorUname, accountSid.Value, NTFSSecurityManagementSuiteCommon.mGlob.BoolToString(0), (strPermission + " *"), NTFSSecurityManagementSuiteCommon.mGlob.BoolToString(IsInheritedFileKT(strPath, accessRule)), objSid, inheritedFrom, , , , lBatchno)
+                            OJLnm(strPath, blnDomain, accessRule.IdentityReference.Value, accessRule.AccessControlType.ToString(), strGorUname, accountSid.Value, BoolToString(0), (strPermission + " *"), BoolToString(IsInheritedFileKT(strPath, accessRule)), objSid, inheritedFrom, , , , lBatchno)
 
                         End If
                         Exit For
@@ -1213,7 +1213,7 @@ Partial Public Class BuiltinReports
 
                     Dim memberInfo As GroupMemeberInfo
                     For Each memberInfo In gg
-                        If lv3iA() Then
+                        If KwjSK() Then
 
                             If (eg.Rows.Count > 0) Then
                                 ' Single quotes are doubled for the DataTable.Select literal, as
@@ -1232,7 +1232,7 @@ Partial Public Class BuiltinReports
                                 ef.Clear()
                                 Dim intRow As Integer
                                 For intRow = 0 To memberRows.Length - 1
-                                    CRpFLZ(memberRows(intRow).Item(2), memberRows(intRow).Item(3), memberRows(intRow).Item(4))
+                                    WriteGroupMembersToList(memberRows(intRow).Item(2), memberRows(intRow).Item(3), memberRows(intRow).Item(4))
                                 Next
                             Else
                                 norUMZ = memberInfo.strSidValue

@@ -71,7 +71,7 @@ Partial Public Class BuiltinReports
             Else
                 aclList = ksecurity.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
             End If
-            ir(ksecurity, strServerName, strPath)
+            GetFolderOwner(ksecurity, strServerName, strPath)
             ' Progress goes to the stream and status file only when IsInteractive is exactly "N".
             If (Me.IsInteractive = "N") Then
                 ValidatorInfo.OpenStream.WriteLine(strFolderPath)

@@ -244,7 +244,7 @@ Partial Public Class BuiltinReports
                             ' The values are read by column index, not by name. Any column
                             ' placed ahead of ServerName or UserName would shift these indexes
                             ' onto the wrong values.
-                            CRpFLZ(CStr(matchedRows(rowIndex)(2)), CStr(matchedRows(rowIndex)(3)), CStr(matchedRows(rowIndex)(4)))
+                            WriteGroupMembersToList(CStr(matchedRows(rowIndex)(2)), CStr(matchedRows(rowIndex)(3)), CStr(matchedRows(rowIndex)(4)))
                         Next
                     Else
                         ' The member list starts empty before GetMemberInformation is called

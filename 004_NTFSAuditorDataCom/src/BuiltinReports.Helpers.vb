@@ -260,4 +260,65 @@ Partial Public Class BuiltinReports
         Return blnStored
     End Function
 
+    ''' <summary>Lets the window repaint between the per-file steps of the account file scan.</summary>
+    Private Sub mlYXu()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Whether the account file scan goes on matching rules: not once the report is cancelled.</summary>
+    Private Function KwjSK() As Boolean
+        Return Not mblnReportProcessingCancelled
+    End Function
+
+    ''' <summary>The SID string of an access rule's identity (a SID or an account name) in its standard form.</summary>
+    Private Function PSgeuID(ByVal intSidFormat As Integer, ByVal strIdentity As String, ByVal blnDomain As Boolean) As Object
+        If strIdentity.StartsWith("S-", StringComparison.OrdinalIgnoreCase) Then Return New System.Security.Principal.SecurityIdentifier(strIdentity).Value
+        Return New System.Security.Principal.NTAccount(strIdentity).Translate(GetType(System.Security.Principal.SecurityIdentifier)).Value
+    End Function
+
+    ''' <summary>The rights of one access rule on strPath as permission text.</summary>
+    Private Function sua5E(ByVal strPath As String, ByVal objRule As System.Security.AccessControl.FileSystemAccessRule) As String
+        Return InterpretAccessMask(objRule.FileSystemRights)
+    End Function
+
+    Private Function IsInheritedFileKT(ByVal strPath As String, ByVal objRule As System.Security.AccessControl.FileSystemAccessRule) As Boolean
+        Return objRule.IsInherited
+    End Function
+
+    ''' <summary>YES or NO for a flag written into a report column.</summary>
+    Private Function BoolToString(ByVal blnValue As Boolean) As String
+        Return IIf(blnValue, YES, NO)
+    End Function
+
+    ''' <summary>
+    ''' Writes the account's permission row for one file found by the account file scan into
+    ''' strTable (the report's permission table when none is given).
+    ''' </summary>
+    Private Sub OJLnm(ByVal strPath As String, ByVal blnDomain As Boolean, ByVal strIdentity As String, ByVal strAccessType As String, ByVal strAccount As String, ByVal strSid As String, ByVal strOwner As String, ByVal strPermission As String, ByVal strInherited As String, ByVal objSid As Object, ByVal objInheritedFrom As Object, Optional ByVal strTable As String = "", Optional ByVal strMembers As String = "", Optional ByVal strMemberType As String = "", Optional ByVal lBatchno As Long = 0)
+        StoreFolderSecurity(IIf(String.IsNullOrEmpty(strTable), MtFKiZ, strTable), AssignedServerName, GetShareFolderNameFromUNCPath(strShareUNCPath), System.IO.Path.GetFileName(strPath), strPath, strAccount, strPermission, strAccessType, strInherited, strMembers, strMemberType, "", "", False)
+    End Sub
+
+    ''' <summary>The owner of a folder's security descriptor as an account name (its SID when it cannot be resolved).</summary>
+    Private Sub GetFolderOwner(ByVal objSecurity As System.Security.AccessControl.FileSystemSecurity, ByVal strServerName As String, ByRef strOwner As String)
+        Dim objOwnerSid As System.Security.Principal.SecurityIdentifier = objSecurity.GetOwner(GetType(System.Security.Principal.SecurityIdentifier))
+        Dim strAccountType As String = String.Empty
+        strOwner = objOwnerSid.Value
+        TranslateAccountSid(objOwnerSid, strServerName, strOwner, strAccountType)
+    End Sub
+
+    ''' <summary>Adds the subfolders directly under strFolder to lstSubFolders.</summary>
+    Private Sub ic(ByVal strFolder As String, ByRef lstSubFolders As List(Of String))
+        Try
+            lstSubFolders.AddRange(System.IO.Directory.GetDirectories(strFolder))
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "ic")
+        End Try
+    End Sub
+
+    ''' <summary>Counts the share about to be processed: intTotal shares in all, intProcessed done so far.</summary>
+    Private Sub PNstQb(ByRef intTotal As Integer, ByRef intProcessed As Integer, ByVal intLastIndex As Integer)
+        intTotal = intLastIndex + 1
+        intProcessed += 1
+    End Sub
+
 End Class
