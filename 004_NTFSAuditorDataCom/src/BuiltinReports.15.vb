@@ -197,7 +197,7 @@ Partial Public Class BuiltinReports
         Try
 
             ' An empty argument falls back to AssignedDomainController.
-            If Not ISEmpty(strDCName) Then
+            If Not mGlob.ISEmpty(strDCName) Then
                 obj = New DirectoryEntry("LDAP://" & strDCName)
             Else
                 obj = New DirectoryEntry("LDAP://" & AssignedDomainController)

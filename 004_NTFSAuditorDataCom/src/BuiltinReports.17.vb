@@ -313,7 +313,7 @@ Partial Public Class BuiltinReports
                 ' must be set for the current share before this is called.
                 query = "INSERT INTO " & tableName & "([Host Name],[Share Name],[Folder/File Name],[Folder/File Type],[Folder/File Path],[Owner],[Share Path],[Full Path]) VALUES (" & HfayH.HYMIw.Quotes(hostName) & "," & HfayH.HYMIw.Quotes(shareName) & "," & HfayH.HYMIw.Quotes(folderName) & "," & HfayH.HYMIw.Quotes(folderType) & "," & HfayH.HYMIw.Quotes(locationPath) & "," & HfayH.HYMIw.Quotes(ownerName) & "," & HfayH.HYMIw.Quotes(strShareUNCPath) & "," & HfayH.HYMIw.Quotes(fullPath) & ")"
 
-                returnStatus = ExecuteSingleSQLQuery(CurrentPath(DatabaseName), query, "StoreFileProperties")
+                returnStatus = ExecuteSQL(CurrentPath(DatabaseName), query, "StoreFileProperties")
             Else
 
                 returnStatus = StoreFileProperties_File(tableName, hostName, shareName, folderName, folderType, fullPath, ownerName, trimLongPath)

@@ -171,7 +171,7 @@ Partial Public Class BuiltinReports
                         Else
                             parentFolder = accountAssignedGroup
                             effectivePermissionsSubGroup.Clear()
-                            GetMemberInformation(mGlob.ObjectType.Account, accountAssignedGroup, AssignedServerName)
+                            GetMemberInformation(mGlob.ObjectType.Group, accountAssignedGroup, AssignedServerName)
                         End If
                     End If
                 End If

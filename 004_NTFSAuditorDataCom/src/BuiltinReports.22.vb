@@ -120,7 +120,7 @@ Partial Public Class BuiltinReports
                     Next
                 End If
 
-                If CheckArrayIsEmpty(Permissionsplitter) Then
+                If IsArrayEmpty(Permissionsplitter) Then
                 End If
 
                 ' When full control is present, the literal "Full control" is stored and the built

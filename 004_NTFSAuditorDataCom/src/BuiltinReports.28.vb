@@ -398,7 +398,7 @@ Partial Public Class BuiltinReports
                     HfayH.HYMIw.Quotes(strOwner) & "," & _
                     HfayH.HYMIw.Quotes(strShareUNCPath) & "," & _
                     HfayH.HYMIw.Quotes(strFullPath) & ")"
-                StoreSearchProperties = ExecuteAccessQuery(CurrentPath("PowerSearch.dat"), strInsertQuery, "StoreSearchProperties")
+                StoreSearchProperties = ExecuteSQL(CurrentPath("PowerSearch.dat"), strInsertQuery, "StoreSearchProperties")
             Else
                 StoreSearchProperties = StoreSearchPropertiesInSQL(strTableName, strHostName, strShareName, strItemName, strFullPath, strOwner, strItemType, strPermissions)
             End If

@@ -181,7 +181,7 @@ Partial Public Class BuiltinReports
                 Call ProcessDirectory(blnListLevel, ep, objComputer, blnIdenticalStatus, XstrDomainName)
             ElseIf lngSubFolderLevel <> 0 Or Me.IncludeLeaf = True Then
                 If Me.IncludeUpto = True Then
-                    FindSubFolderPermissions(strTopFolder, lngSubFolderLevel, strSubFolders)
+                    TraverseSubFolders(strTopFolder, lngSubFolderLevel, strSubFolders)
                     For Each strSubFolder As String In strSubFolders
                         Call ShowDetailedProgressTrack(ep, strSubFolder, "", False, False)
                         ' The top folder was already recorded above. Skipping it here keeps it
@@ -191,7 +191,7 @@ Partial Public Class BuiltinReports
                         End If
                     Next strSubFolder
                 ElseIf Me.IncludeOnlyon = True Then
-                    GetsubfolderonlyonPermissions(strTopFolder, 0, strSubFolders)
+                    TraverseSubFoldersOnlyOn(strTopFolder, 0, strSubFolders)
                     For Each strSubFolder As String In strSubFolders
                         Call ShowDetailedProgressTrack(ep, strSubFolder, "", False, False)
                         If Not String.Equals(strSubFolder, ep) Then
@@ -199,7 +199,7 @@ Partial Public Class BuiltinReports
                         End If
                     Next strSubFolder
                 ElseIf Me.IncludeAfter = True Then
-                    GetsubfolderAfterPermissions(strTopFolder, 0, strSubFolders)
+                    TraverseSubFoldersAfter(strTopFolder, 0, strSubFolders)
                     For Each strSubFolder As String In strSubFolders
                         Call ShowDetailedProgressTrack(ep, strSubFolder, "", False, False)
                         If Not String.Equals(strSubFolder, ep) Then
@@ -207,7 +207,7 @@ Partial Public Class BuiltinReports
                         End If
                     Next strSubFolder
                 ElseIf Me.IncludeLeaf = True Then
-                    GetsubfolderleafPermissions(strTopFolder, strSubFolders)
+                    TraverseSubFoldersOnLeaf(strTopFolder, strSubFolders)
                     For Each strSubFolder As String In strSubFolders
                         Call ShowDetailedProgressTrack(ep, strSubFolder, "", False, False)
                         If Not String.Equals(strSubFolder, ep) Then
@@ -319,7 +319,7 @@ Partial Public Class BuiltinReports
             If blnListLevel = True And lngSubFolderLevel = 0 Then
                 Call ProcessDirectory(blnListLevel, ep, objComputer, blnIdenticalStatus, XstrDomainName)
             ElseIf lngSubFolderLevel <> 0 Then
-                FindSubFolderPermissions(strTopFolder, lngSubFolderLevel, strSubFolders)
+                TraverseSubFolders(strTopFolder, lngSubFolderLevel, strSubFolders)
                 For Each strSubFolder As String In strSubFolders
                     Call ShowDetailedProgressTrack(ep, strSubFolder, "", False, False)
                     ' Skips the top folder, which was recorded just above.

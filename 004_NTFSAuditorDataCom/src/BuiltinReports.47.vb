@@ -55,7 +55,7 @@ Partial Public Class BuiltinReports
                                         "VALUES (" & Quotes(server) & "," & Quotes(Share) & "," & Quotes(FolderName) & "," & Quotes(Foldertype) & "," & Quotes(strFilePath) & "," & Quotes(Owner) & "," & Quotes(SharePath) & "," & Quotes(FolderPath) & ")"
                 ' The Access insert is queued, not executed. True means the row was handed to the
                 ' queue, not that it was written. The last argument names the caller.
-                CreateBuiltInReportWriteReportQueue(CurrentPath(DatabaseName), StrSqlQuery, "StoreBasicFileProperties")
+                ExecuteSQL(CurrentPath(DatabaseName), StrSqlQuery, "StoreBasicFileProperties")
                 StoreBasicFileProperties = True
             Else
                 StoreBasicFileProperties = StoreBasicFilePropertiesSQL(GuidStr, server, Share, FolderName, Foldertype, FolderPath, Owner, IsFolder)
@@ -160,7 +160,7 @@ Partial Public Class BuiltinReports
                 ' name, not by position.
                 StrSqlQuery = "INSERT INTO " & GuidStr & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User Name],[Security],[Inherited],[Apply To],[Access Type],[SID],[Account Type],[Member of],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) " &
                                         "VALUES (" & Quotes(server) & "," & Quotes(Share) & "," & Quotes(FolderName) & "," & Quotes(strFilePath) & "," & Quotes(UserName) & "," & Quotes(Security) & "," & Quotes(Inherited) & "," & Quotes(ApplyTo) & "," & Quotes(AccessType) & "," & Quotes(SID) & "," & Quotes(AccountType) & "," & Quotes(MemberOf) & "," & Quotes(Members) & "," & Quotes(strObjectType) & "," & Quotes(SubGroup) & "," & Quotes(FolderPath) & ")"
-                CreateBuiltInReportWriteReportQueue(CurrentPath(DatabaseName), StrSqlQuery, "StoreBasicFileSecurity")
+                ExecuteSQL(CurrentPath(DatabaseName), StrSqlQuery, "StoreBasicFileSecurity")
                 StoreBasicFileSecurity = True
             Else
                 ' The SQL Server path stores the path untrimmed, because the 240-character trim

@@ -259,7 +259,7 @@ Partial Public Class BuiltinReports
                                 norUMZ = memberInfo.strSidValue
 
                                 ef.Clear()
-                                GetMemberInformation(mGlob.ObjectType.ENTRY, memberInfo.strSidValue, memberInfo.ServerName)
+                                GetMemberInformation(mGlob.ObjectType.Group, memberInfo.strSidValue, memberInfo.ServerName)
                             End If
 
                             ' Writes one row per expanded member. An entry with nothing expanded
@@ -1238,7 +1238,7 @@ Partial Public Class BuiltinReports
                                 norUMZ = memberInfo.strSidValue
 
                                 ef.Clear()
-                                GetMemberInformation(mGlob.ObjectType.ENTRY, memberInfo.strSidValue, memberInfo.ServerName)
+                                GetMemberInformation(mGlob.ObjectType.Group, memberInfo.strSidValue, memberInfo.ServerName)
                             End If
 
                             If (ef.Count > 0) Then

@@ -321,4 +321,56 @@ Partial Public Class BuiltinReports
         intProcessed += 1
     End Sub
 
+    ''' <summary>StoreFolderSecurity's SQL Server write on a connection of its own.</summary>
+    Private Function ServerBasedCircumstances(ByVal tableName As String, ByVal HostName As String, ByVal shareFoldername As String, ByVal Foldername As String, ByVal FolderPath As String, ByVal UserGroupName As String, ByVal strEffectivepermissions As String, ByVal AccountType As String, ByVal strTypeAssignedFrom As String, ByVal FilteredUsers As String, ByVal Members As String, ByVal MemberType As String, ByVal NoOfSubGroupMembers As String, ByVal strNoOfdirectMembers As String, ByVal bFullPath As Boolean) As Boolean
+        Dim ConnSql As SqlClient.SqlConnection = Nothing
+        Try
+            If HfayH.HYMIw.OpenSQLConnection(ConnSql, ADConnectionManager.GetSQLDBName()) Then
+                Return ServerBasedCircumstances(ConnSql, tableName, HostName, shareFoldername, Foldername, FolderPath, UserGroupName, strEffectivepermissions, AccountType, strTypeAssignedFrom, FilteredUsers, Members, MemberType, NoOfSubGroupMembers, strNoOfdirectMembers, bFullPath)
+            End If
+        Finally
+            HfayH.HYMIw.CloseSQLConnection(ConnSql, True)
+        End Try
+        Return False
+    End Function
+
+    ''' <summary>StoreFolderProperties' SQL Server write: one folder row of the main table.</summary>
+    Private Function ServerBasedCircums(ByVal tableName As String, ByVal HostName As String, ByVal shareFoldername As String, ByVal Foldername As String, ByVal FolderPath As String, ByVal strTypeAssignedFrom As String, ByVal strExtraInfo1 As String, ByVal strExtraInfo2 As String, ByVal bFullPath As Boolean) As Boolean
+        Dim ConnSql As SqlClient.SqlConnection = Nothing
+        Dim strSharePath As String = String.Empty
+        Try
+            GetLocationPath(FolderPath, strSharePath, bFullPath)
+            If HfayH.HYMIw.OpenSQLConnection(ConnSql, ADConnectionManager.GetSQLDBName()) Then
+                Using objCmd As New SqlClient.SqlCommand("Insert into [" + ADConnectionManager.GetSQLDBName() + "].dbo." + tableName + "([Host Name],[Share Name],[Sub-Folders],[Folder Path],[Owner],[Share Path],[Full Path]) values (@p0,@p1,@p2,@p3,@p4,@p5,@p6)", ConnSql)
+                    AddTextParameters(objCmd, HostName, shareFoldername, Foldername, strSharePath, strTypeAssignedFrom, strExtraInfo1, FolderPath)
+                    objCmd.ExecuteNonQuery()
+                    Return True
+                End Using
+            End If
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "StoreFolderPropertiesSQL")
+        Finally
+            HfayH.HYMIw.CloseSQLConnection(ConnSql, True)
+        End Try
+        Return False
+    End Function
+
+    ''' <summary>Runs one statement the report writers built against the Access report database strDatabase.</summary>
+    Private Function ExecuteSQL(ByVal strDatabase As String, ByVal strSQL As String, ByVal strFunctionName As String) As Boolean
+        Dim Conn As OleDbConnection = Nothing
+        Try
+            If HfayH.HYMIw.OpenOLEDBConnection(Conn, strDatabase) Then
+                Using MDBcmd As New OleDbCommand(strSQL, Conn)
+                    MDBcmd.ExecuteNonQuery()
+                    Return True
+                End Using
+            End If
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", strFunctionName)
+        Finally
+            HfayH.HYMIw.CloseOLEDBConnection(Conn)
+        End Try
+        Return False
+    End Function
+
 End Class
