@@ -199,7 +199,7 @@ PopulateDBWithBasicAccounts:
                                     ' Lists under the plain suffix are recorded with YES, and the
                                     ' "NI" lists below with NO. ALLOW_ONLY or DENY_ONLY carries
                                     ' the rule kind.
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.YES, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.YES, ObjectType)
 
                                     Exit For
                                 End If
@@ -213,7 +213,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If CommonPermissions.Contains(ACE) Then
                                 If (OnlyTopLevelFlag Or SubfolderFlag Or (InheritanceMode = 3 And IsExcInherited And IsExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.YES, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.YES, ObjectType)
 
                                     Exit For
                                 End If
@@ -227,7 +227,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If CommonPermissions.Contains(ACE) Then
                                 If (OnlyTopLevelFlag Or FilesOnlyFlag Or (InheritanceMode = 3 And IsExcInherited And IsExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.NO, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.NO, ObjectType)
 
                                     Exit For
                                 End If
@@ -241,7 +241,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If CommonPermissions.Contains(ACE) Then
                                 If (OnlyTopLevelFlag Or FilesOnlyFlag Or (InheritanceMode = 3 And IsExcInherited And IsExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.NO, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.NO, ObjectType)
 
                                     Exit For
                                 End If
@@ -258,7 +258,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If CommonPermissions.Contains(ACE) Then
                                 If (OnlyTopLevelFlag Or SubfolderFlag Or (InheritanceMode = 3 And IsExcInherited And IsExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.YES, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.YES, ObjectType)
 
                                     Exit For
                                 End If
@@ -273,7 +273,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If CommonPermissions.Contains(ACE) Then
                                 If (OnlyTopLevelFlag Or SubfolderFlag Or (InheritanceMode = 3 And IsExcInherited And IsExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.YES, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.YES, ObjectType)
 
                                     Exit For
                                 End If
@@ -288,7 +288,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If CommonPermissions.Contains(ACE) Then
                                 If (OnlyTopLevelFlag Or FilesOnlyFlag Or (InheritanceMode = 3 And IsExcInherited And IsExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.NO, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.NO, ObjectType)
 
                                     Exit For
                                 End If
@@ -304,7 +304,7 @@ PopulateDBWithBasicAccounts:
                             If CommonPermissions.Contains(ACE) Then
                                 If (OnlyTopLevelFlag Or FilesOnlyFlag Or (InheritanceMode = 3 And IsExcInherited And IsExcExplicit)) Then
 
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.NO, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.NO, ObjectType)
                                     Exit For
                                 End If
                             End If
@@ -356,7 +356,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If ACE = "FullControl" Then
                                 If (OnlyTopLevelFlag Or SubfolderFlag Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.YES, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.YES, ObjectType)
 
                                     Exit For
                                 End If
@@ -370,7 +370,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If ACE = "FullControl" Then
                                 If (OnlyTopLevelFlag Or SubfolderFlag Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.YES, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.YES, ObjectType)
 
                                     Exit For
                                 End If
@@ -384,7 +384,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If ACE = "FullControl" Then
                                 If (OnlyTopLevelFlag Or FilesOnlyFlag Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.NO, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.NO, ObjectType)
 
                                     Exit For
                                 End If
@@ -398,7 +398,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If ACE = "FullControl" Then
                                 If (OnlyTopLevelFlag Or FilesOnlyFlag Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.NO, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.NO, ObjectType)
 
                                     Exit For
                                 End If
@@ -412,7 +412,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If ACE = "FullControl" Then
                                 If (OnlyTopLevelFlag Or SubfolderFlag Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.YES, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.YES, ObjectType)
 
                                     Exit For
                                 End If
@@ -426,7 +426,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If ACE = "FullControl" Then
                                 If (OnlyTopLevelFlag Or SubfolderFlag Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.YES, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.YES, ObjectType)
 
                                     Exit For
                                 End If
@@ -440,7 +440,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If ACE = "FullControl" Then
                                 If (OnlyTopLevelFlag Or FilesOnlyFlag Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.NO, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.NO, ObjectType)
 
                                     Exit For
                                 End If
@@ -454,7 +454,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If ACE = "FullControl" Then
                                 If (OnlyTopLevelFlag Or FilesOnlyFlag Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.NO, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.NO, ObjectType)
                                     Exit For
                                 End If
                             End If

@@ -373,4 +373,59 @@ Partial Public Class BuiltinReports
         Return False
     End Function
 
+    ''' <summary>StoreBasicFolderSecurity's SQL Server write: the same sixteen values, in the same order.</summary>
+    Private Function StoreBasicFolderSecurityInSQL(ByVal strDatabase As String, ByVal FS_FileOrFolderPath As String, ByVal FS_FileOrFolderName As String, ByVal FSUserorGroupName As String, ByVal FS_SharePath As String, ByVal FSFolderNameType As String, ByVal FSOwnerType As String, ByVal FSPermissionType As String, ByVal FSPropagationType As String, ByVal FSPermissions As String, ByVal FSInheritedFrom As String, ByVal FSEffectivePermission As String, ByVal AccountLogonName As String, ByVal AccLogonName As String, ByVal FS_FileOrFolderParentPath As String, ByVal AccessibilityState As String, ByVal showFullPath As Boolean) As Boolean
+        Dim ConnSql As SqlClient.SqlConnection = Nothing
+        Dim strConvertedPath As String = String.Empty
+        Try
+            GetLocationPath(FS_SharePath, strConvertedPath, showFullPath)
+            If HfayH.HYMIw.OpenSQLConnection(ConnSql, ADConnectionManager.GetSQLDBName()) Then
+                Using objCmd As New SqlClient.SqlCommand("Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strDatabase & " values (@p0,@p1,@p2,@p3,@p4,@p5,@p6,@p7,@p8,@p9,@p10,@p11,@p12,@p13,@p14,@p15)", ConnSql)
+                    AddTextParameters(objCmd, FS_FileOrFolderPath, FS_FileOrFolderName, FSUserorGroupName, strConvertedPath, FSFolderNameType, FSOwnerType, FSPermissionType, FSPropagationType, FSInheritedFrom, FSEffectivePermission, FSPermissions, AccountLogonName, AccLogonName, FS_FileOrFolderParentPath, AccessibilityState, FS_SharePath)
+                    objCmd.ExecuteNonQuery()
+                    Return True
+                End Using
+            End If
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "StoreBasicFolderSecurityInSQL")
+        Finally
+            HfayH.HYMIw.CloseSQLConnection(ConnSql, True)
+        End Try
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' The membership texts for one member found under a domain group: the member (with
+    ''' "->group" below the first level), the class of the group it came through and the member's
+    ''' directory name. Without a member entry only the first two are set.
+    ''' </summary>
+    Private Sub FindDomaintypeForSID(ByVal objTopEntry As DirectoryServices.DirectoryEntry, ByVal objGroupEntry As DirectoryServices.DirectoryEntry, ByVal objMemberEntry As Object, ByVal level As Integer, ByRef strMemberPath As String, ByRef strMemberClass As String, ByRef strMemberName As String, ByVal blnUnresolved As Boolean)
+        Dim strMemberAccount As String = String.Empty
+        Dim strGroupAccount As String = String.Empty
+        Dim objMemberSid As New System.Security.Principal.SecurityIdentifier(DirectCast(IIf(blnUnresolved OrElse objMemberEntry Is Nothing, objTopEntry, objMemberEntry).Properties("ObjectSid").Value, Byte()), 0)
+        Dim objGroupSid As New System.Security.Principal.SecurityIdentifier(DirectCast(objGroupEntry.Properties("ObjectSid").Value, Byte()), 0)
+        ConvertSIDToAccountName(objMemberSid, AssignedDomainController, strMemberAccount)
+        ConvertSIDToAccountName(objGroupSid, AssignedDomainController, strGroupAccount)
+        If level <= 1 Then
+            strMemberPath = strMemberAccount
+            strMemberClass = objTopEntry.SchemaClassName
+        Else
+            strMemberPath = strMemberAccount & "->" & strGroupAccount
+            strMemberClass = objGroupEntry.SchemaClassName
+        End If
+        strMemberName = IIf(blnUnresolved OrElse objMemberEntry Is Nothing, String.Empty, objMemberEntry.Name)
+    End Sub
+
+    ''' <summary>Keeps the membership texts of the member just found for the member-server report row.</summary>
+    Private Sub StoreBasicFolderSecurity(ByVal strMemberPath As String, ByVal strMemberClass As String, ByVal strMemberName As String)
+        mStrGroupMembers = strMemberPath
+        mStrSubject = strMemberClass
+        mStrMembersDisplayName = strMemberName
+    End Sub
+
+    ''' <summary>Writes the member-server membership row of strAccount: the member path, its class and name.</summary>
+    Private Function StoreBasicFolderSecurityToDB(ByVal strServerName As String, ByVal strAccountName As String, ByVal strMemberPath As String, ByVal strMemberClass As String, ByVal strMemberName As String) As Boolean
+        Return StoreFolderSecurity(MtFKiZ, strServerName, String.Empty, String.Empty, String.Empty, strAccountName, String.Empty, strMemberClass, String.Empty, strMemberPath, strMemberClass, strMemberName, String.Empty, False)
+    End Function
+
 End Class
