@@ -552,7 +552,7 @@ Partial Public Class BuiltinReports
         strConstr = CurrentPath("NTFSSABR.ark")
         ' The store is filled only when it has no row at all for the domain. If rows exist but
         ' none is a DC, no refresh happens and the lookup below finds nothing.
-        If Not mdlConnection.HasData(strSQL, strConstr) Then
+        If Not HfayH.HYMIw.HasData(strSQL, strConstr) Then
             Dim loADInfo As Object
             loADInfo = CreateObject("NTFSSecSuiteSupport.ARKInfo")
             loADInfo.ErrorLogFileName = CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")

@@ -595,7 +595,7 @@ Partial Public Class BuiltinReports
             End If
 
             boolIsOnlyMembership = False
-            strPermission = ConvertPermissionsToCommaSeparatedString(aclRule.FileSystemRights, boolIsOnlyMembership, strFilePermission)
+            strPermission = InterpretAccessMaskBasicRights(aclRule.FileSystemRights, boolIsOnlyMembership, strFilePermission)
 
             'Get the Apply to information
             strApplyTo = CStr(GetApplyTo(CShort(aclRule.InheritanceFlags), CShort(aclRule.PropagationFlags), strFolderPath))

@@ -221,17 +221,45 @@ Partial Public Class BuiltinReports
     ''' column order.
     ''' </summary>
     Private Function StoreACEDetailsForSecurityVulnerabilities(ByVal strTableName As String, ByVal strHostName As String, ByVal strShareName As String, ByVal strFolderName As String, ByVal strFolderPath As String, ByVal strAccountName As String, ByVal strRights As String, ByVal strInherited As String, ByVal strApplyTo As String, ByVal strAccountType As String, ByVal strAccessType As String, ByVal strDetail1 As String, ByVal strDetail2 As String, ByVal strDetail3 As String, ByVal strDetail4 As String, ByVal strDetail5 As String, ByVal strDetail6 As String, ByVal blnFullPath As Boolean, Optional ByVal strExtraInfo As String = "") As Boolean
+        Return InsertReportRow(strTableName, blnFullPath, strHostName, strShareName, strFolderName, strFolderPath, strAccountName, strRights, strInherited, strApplyTo, strAccountType, strAccessType, strDetail1, strDetail2, strDetail3, strDetail4, strDetail5, strDetail6)
+    End Function
+
+    ''' <summary>
+    ''' One permission row of the folder-permission report: host, share, folder, path as shown,
+    ''' account, rights, inherited, applies-to, account and access type, SID, memberships and the
+    ''' three detail columns, in the table's column order.
+    ''' </summary>
+    Private Function WriteReportData(ByVal strTableName As String, ByVal strHostName As String, ByVal strShareName As String, ByVal strFolderName As String, ByVal strFolderPath As String, ByVal strAccountName As String, ByVal strRights As String, ByVal strInherited As String, ByVal strApplyTo As String, ByVal strAccountType As String, ByVal strAccessType As String, ByVal strSid As String, ByVal strMembership As String, ByVal strDetail1 As String, ByVal strDetail2 As String, ByVal strDetail3 As String, ByVal blnFullPath As Boolean, ByVal strExtraInfo As String) As Boolean
+        Return InsertReportRow(strTableName, blnFullPath, strHostName, strShareName, strFolderName, strFolderPath, strAccountName, strRights, strInherited, strApplyTo, strAccountType, strAccessType, strSid, strMembership, strDetail1, strDetail2, strDetail3)
+    End Function
+
+    ''' <summary>
+    ''' The error rows of a folder the report cannot read: the message as the folder row of the
+    ''' main table.
+    ''' </summary>
+    Private Function WriteReportData(ByVal strMainTable As String, ByVal strDetailTable As String, ByVal strMessage As String, ByVal strShareFolderName As String, ByVal strSharePath As String, ByVal strServerName As String, ByVal strFolderName As String, ByVal strFolderPath As String, ByVal strShareName As String, ByVal blnHideIdenticalPermissions As Boolean, ByVal blnFullPath As Boolean, ByVal strDomainName As String) As Boolean
+        Return StoreFolderProperties(strMainTable, strServerName, strShareFolderName, strFolderName, strSharePath, strMessage, String.Empty, String.Empty, blnFullPath)
+    End Function
+
+    ''' <summary>
+    ''' Inserts arrValues (the fourth being the folder path) as one row of strTableName in the
+    ''' report database, Access or SQL Server, as parameters; for Access a path over 240
+    ''' characters is shortened when blnFullPath is set.
+    ''' </summary>
+    Private Function InsertReportRow(ByVal strTableName As String, ByVal blnFullPath As Boolean, ByVal ParamArray arrValues() As String) As Boolean
         Dim strLocationPath As String = String.Empty
         Dim blnStored As Boolean = False
+        Dim strMarks As String = String.Empty
         Try
-            GetLocationPath(strFolderPath, strLocationPath, blnFullPath)
-            Dim arrValues As String() = {strHostName, strShareName, strFolderName, strLocationPath, strAccountName, strRights, strInherited, strApplyTo, strAccountType, strAccessType, strDetail1, strDetail2, strDetail3, strDetail4, strDetail5, strDetail6}
+            GetLocationPath(arrValues(3), strLocationPath, blnFullPath)
+            arrValues(3) = strLocationPath
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 If blnFullPath AndAlso strLocationPath.Length > 240 Then arrValues(3) = CreateTrimmedPath(strLocationPath)
+                strMarks = String.Join(",", Enumerable.Repeat("?", arrValues.Length))
                 Dim Conn As OleDbConnection = Nothing
                 Try
                     If HfayH.HYMIw.OpenOLEDBConnection(Conn, CurrentPath(DatabaseName)) Then
-                        Using MDBcmd As New OleDbCommand("INSERT INTO " & strTableName & " VALUES (?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?)", Conn)
+                        Using MDBcmd As New OleDbCommand("INSERT INTO " & strTableName & " VALUES (" & strMarks & ")", Conn)
                             AddTextParameters(MDBcmd, arrValues)
                             MDBcmd.ExecuteNonQuery()
                             blnStored = True
@@ -241,10 +269,11 @@ Partial Public Class BuiltinReports
                     HfayH.HYMIw.CloseOLEDBConnection(Conn)
                 End Try
             Else
+                strMarks = String.Join(",", Enumerable.Range(0, arrValues.Length).Select(Function(i) "@p" & i))
                 Dim sqlConn As SqlClient.SqlConnection = Nothing
                 Try
                     If HfayH.HYMIw.OpenSQLConnection(sqlConn, ADConnectionManager.GetSQLDBName()) Then
-                        Using sqlCmd As New SqlClient.SqlCommand("INSERT INTO [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & " VALUES (@p0,@p1,@p2,@p3,@p4,@p5,@p6,@p7,@p8,@p9,@p10,@p11,@p12,@p13,@p14,@p15)", sqlConn)
+                        Using sqlCmd As New SqlClient.SqlCommand("INSERT INTO [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & " VALUES (" & strMarks & ")", sqlConn)
                             AddTextParameters(sqlCmd, arrValues)
                             sqlCmd.ExecuteNonQuery()
                             blnStored = True
@@ -255,9 +284,29 @@ Partial Public Class BuiltinReports
                 End Try
             End If
         Catch ex As Exception
-            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "StoreACEDetailsForSecurityVulnerabilities")
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "InsertReportRow")
         End Try
         Return blnStored
+    End Function
+
+    ''' <summary>The share part of a UNC path: "\\srv\share\dir" gives "share".</summary>
+    Private Function GetShareNameFromUNCPath(ByVal strUNCPath As String) As String
+        Dim arrParts As String() = strUNCPath.TrimStart("\"c).Split("\"c)
+        Return IIf(arrParts.Length > 1, arrParts(1), String.Empty)
+    End Function
+
+    ''' <summary>The last segment of a path: "\\srv\share\dir" gives "dir".</summary>
+    Private Function GetFolderNameFromUNCPath(ByVal strUNCPath As String) As String
+        Return System.IO.Path.GetFileName(strUNCPath.TrimEnd("\"c))
+    End Function
+
+    ''' <summary>The fields of one share-level entry (share path first), as joined with SEPERATOR.</summary>
+    Private Function GetParentFolderPath(ByVal varEntry As Object) As String()
+        Return Split(CStr(varEntry), SEPERATOR)
+    End Function
+
+    Private Function IsFolderExists(ByVal strPath As String) As Boolean
+        Return System.IO.Directory.Exists(strPath)
     End Function
 
     ''' <summary>Lets the window repaint between the per-file steps of the account file scan.</summary>
@@ -426,6 +475,21 @@ Partial Public Class BuiltinReports
     ''' <summary>Writes the member-server membership row of strAccount: the member path, its class and name.</summary>
     Private Function StoreBasicFolderSecurityToDB(ByVal strServerName As String, ByVal strAccountName As String, ByVal strMemberPath As String, ByVal strMemberClass As String, ByVal strMemberName As String) As Boolean
         Return StoreFolderSecurity(MtFKiZ, strServerName, String.Empty, String.Empty, String.Empty, strAccountName, String.Empty, strMemberClass, String.Empty, strMemberPath, strMemberClass, strMemberName, String.Empty, False)
+    End Function
+
+    ''' <summary>
+    ''' The rights of an access mask as the names Windows shows for them, each ended by "#", in the
+    ''' order of the advanced security dialog (the order GetBasicCategory matches).
+    ''' </summary>
+    Private Function GetAceRights(ByVal AccessMask As System.Security.AccessControl.FileSystemRights) As String
+        Dim arrRights As System.Security.AccessControl.FileSystemRights() = {System.Security.AccessControl.FileSystemRights.ExecuteFile, System.Security.AccessControl.FileSystemRights.ReadData, System.Security.AccessControl.FileSystemRights.ReadAttributes, System.Security.AccessControl.FileSystemRights.ReadExtendedAttributes, System.Security.AccessControl.FileSystemRights.WriteData, System.Security.AccessControl.FileSystemRights.AppendData, System.Security.AccessControl.FileSystemRights.WriteAttributes, System.Security.AccessControl.FileSystemRights.WriteExtendedAttributes, System.Security.AccessControl.FileSystemRights.DeleteSubdirectoriesAndFiles, System.Security.AccessControl.FileSystemRights.Delete, System.Security.AccessControl.FileSystemRights.ReadPermissions, System.Security.AccessControl.FileSystemRights.ChangePermissions, System.Security.AccessControl.FileSystemRights.TakeOwnership}
+        Dim arrNames As String() = {"Traverse Folder / Execute File", "List Folder / Read Data", "Read Attributes", "Read Extended Attributes", "Create Files / Write Data", "Create Folders / Append Data", "Write Attributes", "Write Extended Attributes", "Delete Subfolders and Files", "Delete", "Read Permissions", "Change Permissions", "Take Ownership"}
+        Dim sbRights As New System.Text.StringBuilder
+        AccessMask = MapGenericRightsToFileSystemRights(AccessMask)
+        For index As Integer = 0 To arrRights.Length - 1
+            If (AccessMask And arrRights(index)) = arrRights(index) Then sbRights.Append(arrNames(index)).Append(PERM_SEPERATOR)
+        Next
+        Return sbRights.ToString()
     End Function
 
 End Class
