@@ -363,9 +363,9 @@ Partial Public Class BuiltinReports
                 ' strSpecialPermissions starts empty and is passed on to every report row written
                 ' below.
                 GETALLPARENTFOLDERS(FileObjectSecurity, SharePath, strSpecialPermissions)
-                GetFileObjectType(FileObjectpath, strObjectType)
+                GetInitialPath(FileObjectpath, strObjectType)
 
-                strShareName = GetShareFolderNameFromUNCPath(CurrentSharePath)
+                strShareName = GetShareFolderNameFromUNCPath(strShareUNCPath)
                 strShareName = Path.GetFileName(strShareName)
                 ' A file takes the share folder from its own path. A folder that is the share
                 ' itself uses the share path, and a nested folder uses its parent directory.
@@ -373,8 +373,8 @@ Partial Public Class BuiltinReports
                     GetShareFolderNameFromUNCPathForFile(FileObjectpath, strShareFOlderPath)
                     StrShareLocalFolderName = Path.GetFileName(strShareFOlderPath)
                 ElseIf String.Equals(strObjectType, TYPE_FOLDER) Then
-                    If String.Equals(CurrentSharePath, FileObjectpath) Then
-                        strShareFOlderPath = CurrentSharePath
+                    If String.Equals(strShareUNCPath, FileObjectpath) Then
+                        strShareFOlderPath = strShareUNCPath
                         StrShareLocalFolderName = GetShareFolderNameFromUNCPath(FileObjectpath)
                         StrShareLocalFolderName = Path.GetFileName(StrShareLocalFolderName)
                     Else

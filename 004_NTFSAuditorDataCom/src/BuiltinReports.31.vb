@@ -34,7 +34,7 @@ Partial Public Class BuiltinReports
                 col = objFSecurity.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
             End If
             GetServerName(objFSecurity, Username, strServerName)
-            GetInheritanceType(strFilePath, ObjectType)
+            GetInitialPath(strFilePath, ObjectType)
             strShareName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             ' The share name comes from the scan root strShareUNCPath, not from strFilePath, so
             ' every item in one scan gets the same share name. Only its last path segment is kept.

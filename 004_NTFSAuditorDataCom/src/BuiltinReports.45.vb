@@ -45,7 +45,7 @@ Partial Public Class BuiltinReports
         Dim FullPath As String = String.Empty
         Dim strInsertQuery As String = String.Empty
         Try
-            SetCurrentPath(ShareFolderPath, FullPath, IncludeOwner)
+            GetLocationPath(ShareFolderPath, FullPath, IncludeOwner)
             If OpenSQLConnection(connection, ADConnectionManager.GetSQLDBName()) = True Then
                 strInsertQuery = "Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & StoreTable & _
                 "([Host Name],[SecShareName],[SecFolderName],[SecFolderPath],[User Name],[Security] ,[Inherited],[Apply To],[Access Type],[SID],[Account Type],[Member of],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) " & _
@@ -347,7 +347,7 @@ Partial Public Class BuiltinReports
             '\\AD056 File column in NTFS audit report is missing
             objSecurity = System.IO.File.GetAccessControl(ObjectPath)
             '* Build object's name
-            GetObjectSrcFullName(objSecurity, ServerName, strFullObjectName)
+            GetFolderOwner(objSecurity, ServerName, strFullObjectName)
             ' Status output comes after the ACL read. A path whose ACL cannot be read is
             ' therefore never written to the status file and goes to the Catch instead.
             If IsInteractive = "N" Then
@@ -361,7 +361,7 @@ Partial Public Class BuiltinReports
             ' blnHideIdenticalPerms is set, nothing is stored for this object.
             If Not AllowOnlyNonsecurityAudit(ObjectPath) Then
                 '\\AD056 File column in NTFS audit report is missing
-                If GetObjectPermission(MainTable,
+                If StoreFileProperties(MainTable,
                                   ServerName,
                                   ObjShare,
                                   strFileName,
@@ -369,7 +369,7 @@ Partial Public Class BuiltinReports
                                   ObjectPath,
                                   strFullObjectName,
                                   False) Then
-                    GetObjectOwnerPermissions(blnObjectIsAFolder,
+                    ProcessFileAceList(blnObjectIsAFolder,
                                        ObjShare,
                                        strFileName,
                                        ObjectPath,
@@ -388,7 +388,7 @@ Partial Public Class BuiltinReports
                         ' For Report223, rows are stored only while iMWy is True. If iMWy is
                         ' False here, GetSelectedAccountsFromDB runs and iMWy is tested again.
                         If iMWy Then
-                            GetObjectPermission(MainTable,
+                            StoreFileProperties(MainTable,
                       ServerName,
                       ObjShare,
                       strFileName,
@@ -396,7 +396,7 @@ Partial Public Class BuiltinReports
                       ObjectPath,
                       strFullObjectName,
                       False)
-                            StoreBasicShareInformation(MtFKiZ,
+                            WriteReportData(MtFKiZ,
                                                      ServerName,
                                                      ObjShare,
                                                      strFileName,
@@ -414,7 +414,7 @@ Partial Public Class BuiltinReports
                               MainTable,
                               MtFKiZ)
                             If iMWy Then
-                                GetObjectPermission(MainTable,
+                                StoreFileProperties(MainTable,
                            ServerName,
                            ObjShare,
                            strFileName,
@@ -422,7 +422,7 @@ Partial Public Class BuiltinReports
                            ObjectPath,
                            strFullObjectName,
                            False)
-                                StoreBasicShareInformation(MtFKiZ,
+                                WriteReportData(MtFKiZ,
                                                           ServerName,
                                                           ObjShare,
                                                           strFileName,
@@ -436,7 +436,7 @@ Partial Public Class BuiltinReports
                             End If
                         End If
                     Else
-                        GetObjectPermission(MainTable,
+                        StoreFileProperties(MainTable,
                           ServerName,
                           ObjShare,
                           strFileName,
@@ -444,7 +444,7 @@ Partial Public Class BuiltinReports
                           ObjectPath,
                           strFullObjectName,
                           False)
-                        StoreBasicShareInformation(MtFKiZ,
+                        WriteReportData(MtFKiZ,
                                                 ServerName,
                                                 ObjShare,
                                                 strFileName,
@@ -457,7 +457,7 @@ Partial Public Class BuiltinReports
                           False, "")
                     End If
                 Else
-                    GetObjectPermission(MainTable,
+                    StoreFileProperties(MainTable,
                          ServerName,
                          ObjShare,
                          strFileName,
@@ -465,7 +465,7 @@ Partial Public Class BuiltinReports
                          ObjectPath,
                          strFullObjectName,
                          False)
-                    StoreBasicShareInformation(MtFKiZ,
+                    WriteReportData(MtFKiZ,
                                              ServerName,
                                              ObjShare,
                                              strFileName,
@@ -493,7 +493,7 @@ Partial Public Class BuiltinReports
             ' ". Such rows are written only when IncludeErrorDetails is set and a description
             ' exists.
             If IncludeErrorDetails AndAlso Not String.IsNullOrEmpty(StrError) Then
-                GetObjectPermission(MainTable,
+                StoreFileProperties(MainTable,
                          ServerName,
                          ObjShare + " <" + StrError + "> ",
                          strFileName + " <" + StrError + "> ",
@@ -501,7 +501,7 @@ Partial Public Class BuiltinReports
                          ObjectPath + " <" + StrError + "> ",
                          strFullObjectName,
                          True)
-                StoreBasicShareInformation(MtFKiZ,
+                WriteReportData(MtFKiZ,
                                        ServerName,
                                        ObjShare + " <" + StrError + "> ",
                                        strFileName + " <" + StrError + "> ",

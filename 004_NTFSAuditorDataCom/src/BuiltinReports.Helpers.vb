@@ -492,4 +492,29 @@ Partial Public Class BuiltinReports
         Return sbRights.ToString()
     End Function
 
+    ''' <summary>Whether strPath is a file (TYPE_FILE) or a folder (TYPE_FOLDER); empty when it is neither.</summary>
+    Private Sub GetInitialPath(ByVal strPath As String, ByRef strObjectType As String)
+        If System.IO.File.Exists(strPath) Then
+            strObjectType = TYPE_FILE
+        ElseIf System.IO.Directory.Exists(strPath) Then
+            strObjectType = TYPE_FOLDER
+        Else
+            strObjectType = String.Empty
+        End If
+    End Sub
+
+    ''' <summary>Whether the item takes its permissions from its parent (inheritance not blocked).</summary>
+    Private Function EnableInheritance(ByVal strPath As String) As Boolean
+        Return Not System.IO.File.GetAccessControl(strPath).AreAccessRulesProtected
+    End Function
+
+    ''' <summary>
+    ''' True when the item only carries what it inherits: inheritance on and no explicit access
+    ''' rule, so the report shows it as the same as its parent.
+    ''' </summary>
+    Private Function AllowOnlyNonsecurityAudit(ByVal strPath As String) As Boolean
+        Dim objSecurity As System.Security.AccessControl.FileSecurity = System.IO.File.GetAccessControl(strPath)
+        Return Not objSecurity.AreAccessRulesProtected AndAlso objSecurity.GetAccessRules(True, False, GetType(System.Security.Principal.SecurityIdentifier)).Count = 0
+    End Function
+
 End Class
