@@ -439,7 +439,7 @@ Partial Public Class BuiltinReports
 
                     ' Only a successful lookup is cached. A domain whose controller cannot be
                     ' found is looked up again for every user.
-                    AssignedDomainController = GetDCForBuiltinReportsForDomain(strDomainName, dcConnection, dcSearchMode, dcFound, dcEntry, useGlobalCatalog, dcSearcher, dcResult)
+                    AssignedDomainController = GetDomainController(strDomainName, dcConnection, dcSearchMode, dcFound, dcEntry, useGlobalCatalog, dcSearcher, dcResult)
 
                     If AssignedDomainController = String.Empty Then
                         WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "StoreEffectivePermissionForUser")

@@ -259,7 +259,7 @@ Partial Public Class BuiltinReports
                     g_blnHasRights = dThisEntry.IsHasRights
                 Else
                     SyncLock gf
-                        GetDomainAndDCName(strDomainforGetPermiison, objDCName, g_strDomainName, g_strUserName, g_strPassword, g_blnHasRights)
+                        GetDomainControllerInfo(strDomainforGetPermiison, objDCName, g_strDomainName, g_strUserName, g_strPassword, g_blnHasRights)
 
                         ' If no domain controller is found nothing is stored, so the next call
                         ' for this domain tries the lookup again.

@@ -550,7 +550,7 @@ Partial Public Class BuiltinReports
                         ' so an unresolved domain is looked up and logged again on every later
                         ' ACE.
                         SyncLock gf
-                            CheckDCAndAssignCredentials(strUserDomain, obj, strDCName, strUserName, strPassword, blnIsHasRights)
+                            GetDomainControllerInfo(strUserDomain, obj, strDCName, strUserName, strPassword, blnIsHasRights)
                             If strDCName = String.Empty Then
                                 WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "ProcessUserAndGroupsFromAceList")
                             ElseIf Not gf.ContainsKey(strUserDomain.ToUpper()) Then

@@ -95,7 +95,7 @@ Partial Public Class BuiltinReports
                 If fsTfN = False Then
                     strDomain = Mid(userpath, 1, InStr(userpath, "\") - 1)
                     'get domaincontroller
-                    AssignedDomainController = ahSrJ(strDomain, objDomainContext, objDom, blnAssDC, exc, blnGetDMinfo, NetBiosName, objctx)
+                    AssignedDomainController = GetDomainController(strDomain, objDomainContext, objDom, blnAssDC, exc, blnGetDMinfo, NetBiosName, objctx)
                     ' A missing domain controller is only logged. The lookup still continues, so
                     ' the result may be incomplete, as the message says.
                     If AssignedDomainController = String.Empty Then
@@ -194,7 +194,7 @@ Partial Public Class BuiltinReports
                     ' Catch with an empty list.
                     strDomain = Mid(strGrouppath, 1, InStr(strGrouppath, "\") - 1)
                     'get domaincontroller
-                    AssignedDomainController = ahSrJ(strDomain, objDomainContext, objDom, blnAssDC, exc, blnGetDMinfo, NetBiosName, objctx)
+                    AssignedDomainController = GetDomainController(strDomain, objDomainContext, objDom, blnAssDC, exc, blnGetDMinfo, NetBiosName, objctx)
 
                     If AssignedDomainController = String.Empty Then
                         WriteToLog(0, "Domain: " & strDomain & ",GroupName: " & strGrouppath, "Built-in Reports", "GetMembershipForGroupFromDC")

@@ -264,7 +264,7 @@ Partial Public Class BuiltinReports
             ' With an empty domain name no lookup is done, and AssignedDomainController keeps
             ' whatever value it had before.
             If Not String.IsNullOrEmpty(strDomainName) AndAlso Not blnSameDomain Then
-                AssignedDomainController = ahSrJ(strDomainName, objDomainEntry, udtDomainInfo, blnDomainFlag, objDomainSearcher, blnDomainFound, objDomainResult, objDomainExtra)
+                AssignedDomainController = GetDomainController(strDomainName, objDomainEntry, udtDomainInfo, blnDomainFlag, objDomainSearcher, blnDomainFound, objDomainResult, objDomainExtra)
                 ' A missing domain controller is only logged, and the scan still runs.
                 If AssignedDomainController = System.String.Empty Then WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "GetVulnerabiltiesSubFolderForBrokenInheritance")
             End If

@@ -227,7 +227,7 @@ Partial Public Class BuiltinReports
                             ' When a domain name is given, the lookup runs again for every unknown
                             ' User entry. Its result overwrites AssignedDomainController, which
                             ' the calling code also reads.
-                            AssignedDomainController = GetUsersDomainName(strDomainName, objDomainDN, objSearchParent, blnDomainFound, objSelectedDN, blnReportCancel, objLocatableObject, objOverrideObject)
+                            AssignedDomainController = GetDomainController(strDomainName, objDomainDN, objSearchParent, blnDomainFound, objSelectedDN, blnReportCancel, objLocatableObject, objOverrideObject)
                             If AssignedDomainController = String.Empty Then
                                 WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "VulnerabilitiesACEListForOrphaned")
                             End If
@@ -538,7 +538,7 @@ Skip_dir:
 
             If Not String.IsNullOrEmpty(strDomainName) Then
                 If blnIsSameDomain = False Then
-                    AssignedDomainController = GetUsersDomainName(strDomainName, objDomainNCDN, objSearchParent, blnDomainFound, objSelectedDN, blnReportCancel, objLocatableObject, objDestinationDN)
+                    AssignedDomainController = GetDomainController(strDomainName, objDomainNCDN, objSearchParent, blnDomainFound, objSelectedDN, blnReportCancel, objLocatableObject, objDestinationDN)
                     If AssignedDomainController = String.Empty Then
                         WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "GetVulnerabilitiesSubFolderForDisableAccount")
                     End If

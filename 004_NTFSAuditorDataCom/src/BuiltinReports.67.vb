@@ -116,7 +116,7 @@ Partial Public Class BuiltinReports
                         ' This lookup runs again for every User rule while strDomainController is
                         ' non-empty. When it is empty, the domain controller left by the share
                         ' pass is used.
-                        AssignedDomainController = ahSrJ(strDomainController, objDeAdvancedSearcher, objSearchResult, blnIsAutoRidRange,
+                        AssignedDomainController = GetDomainController(strDomainController, objDeAdvancedSearcher, objSearchResult, blnIsAutoRidRange,
                         objServerEntries, blnIsAuditorDomainAccount, subRoot, subSourceDomainName)
 
                         If AssignedDomainController = String.Empty Then
@@ -293,7 +293,7 @@ Partial Public Class BuiltinReports
             LfNrPZ = String.Empty
 
             If Not String.IsNullOrEmpty(strDomainName) AndAlso blnTargetDomainSearched = False Then
-                AssignedDomainController = ahSrJ(strDomainName, objDeAdvancedSearcher, objSearchResult, blnIsAutoRidRange, objServerEntries, blnIsAuditorDomainAccount,
+                AssignedDomainController = GetDomainController(strDomainName, objDeAdvancedSearcher, objSearchResult, blnIsAutoRidRange, objServerEntries, blnIsAuditorDomainAccount,
                                                                 subRoot, subSourceDomainName)
 
                 If AssignedDomainController = String.Empty Then

@@ -649,7 +649,7 @@ Partial Public Class BuiltinReports
             If Not String.IsNullOrEmpty(strDomainName) Then
 
                 If blnSameDomain = False Then
-                    AssignedDomainController = ahSrJ(strDomainName, strOWnerSid, objOwnerSID, blnFileGroup, objOwnerSID1, blnIsError, objAuthType, objServer)
+                    AssignedDomainController = GetDomainController(strDomainName, strOWnerSid, objOwnerSID, blnFileGroup, objOwnerSID1, blnIsError, objAuthType, objServer)
                     ' Visual Basic compares Nothing equal to String.Empty here, so a Nothing
                     ' result is logged too.
                     If AssignedDomainController = String.Empty Then

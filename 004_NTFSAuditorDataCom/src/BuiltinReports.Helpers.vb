@@ -517,4 +517,61 @@ Partial Public Class BuiltinReports
         Return Not objSecurity.AreAccessRulesProtected AndAlso objSecurity.GetAccessRules(True, False, GetType(System.Security.Principal.SecurityIdentifier)).Count = 0
     End Function
 
+    ''' <summary>
+    ''' Finds a domain controller of strDomainName through the directory (with the stored
+    ''' credentials of the domain when there are any). objContext gets the directory context
+    ''' used, blnFound whether a controller answered, objDomain the domain; the other arguments
+    ''' are left as they are. Returns the controller's name, or "" when none is found.
+    ''' </summary>
+    Private Function GetDomainController(ByVal strDomainName As String, ByRef objContext As Object, ByRef objSearchMode As Object, ByRef blnFound As Object, ByRef objDomain As Object, ByRef objOption1 As Object, ByRef objOption2 As Object, ByRef objOption3 As Object) As String
+        Dim strUserName As String = String.Empty
+        Dim strPassword As String = String.Empty
+        Dim blnHasRights As Boolean
+        blnFound = False
+        Try
+            GetStoredCredentials(strDomainName, strUserName, strPassword, blnHasRights)
+            Dim objDirectoryContext As DirectoryServices.ActiveDirectory.DirectoryContext
+            If blnHasRights Then
+                objDirectoryContext = New DirectoryServices.ActiveDirectory.DirectoryContext(DirectoryServices.ActiveDirectory.DirectoryContextType.Domain, strDomainName)
+            Else
+                objDirectoryContext = New DirectoryServices.ActiveDirectory.DirectoryContext(DirectoryServices.ActiveDirectory.DirectoryContextType.Domain, strDomainName, strUserName, strPassword)
+            End If
+            objContext = objDirectoryContext
+            Dim objFoundDomain As DirectoryServices.ActiveDirectory.Domain = DirectoryServices.ActiveDirectory.Domain.GetDomain(objDirectoryContext)
+            objDomain = objFoundDomain
+            Dim strDCName As String = objFoundDomain.FindDomainController().Name
+            blnFound = True
+            Return strDCName
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "GetDomainController")
+        End Try
+        Return String.Empty
+    End Function
+
+    ''' <summary>The domain controller of the folder's server domain (the report's assigned domain).</summary>
+    Private Sub GetDomainController(ByVal objSecurity As System.Security.AccessControl.FileSystemSecurity, ByVal strServerName As String, ByRef strDomainController As String)
+        strDomainController = GetDomainController(AssignedDomainName, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' The stored connect-as account of a domain ("DOMAIN\user" and its password); without one
+    ''' the logged-on account is used (blnHasRights True).
+    ''' </summary>
+    Private Sub GetStoredCredentials(ByVal strDomainName As String, ByRef strUserName As String, ByRef strPassword As String, ByRef blnHasRights As Boolean)
+        Dim lstProfiles As List(Of String) = ADConnectionManager.GetStoredPasswordsForDomain(strDomainName)
+        strUserName = String.Empty
+        strPassword = String.Empty
+        blnHasRights = (lstProfiles Is Nothing OrElse lstProfiles.Count = 0)
+        If Not blnHasRights Then
+            strUserName = lstProfiles(0)
+            ADConnectionManager.FindCredentailsOfConnectionManager(strDomainName, strUserName, strPassword)
+        End If
+    End Sub
+
+    ''' <summary>The domain controller of strDomainName with the account to reach it (see GetStoredCredentials).</summary>
+    Private Sub GetDomainControllerInfo(ByVal strDomainName As String, ByRef objDomain As Object, ByRef strDCName As String, ByRef strUserName As String, ByRef strPassword As String, ByRef blnHasRights As Boolean)
+        GetStoredCredentials(strDomainName, strUserName, strPassword, blnHasRights)
+        strDCName = GetDomainController(strDomainName, Nothing, Nothing, Nothing, objDomain, Nothing, Nothing, Nothing)
+    End Sub
+
 End Class

@@ -182,6 +182,24 @@ Public Enum InheritanceModeValues As Integer
     ThisFolderSubfoldersandfiles = 3
 End Enum
 
+''' <summary>How a domain controller was looked up: in the domain or through a global catalog.</summary>
+Namespace DomainLookup
+    Public Enum DCSearchMode As Integer
+        Domain = 0
+        GlobalCatalog = 1
+    End Enum
+End Namespace
+
+''' <summary>Where a directory search for a user's domain starts: the domain or the whole forest.</summary>
+Namespace ADSearch
+    Public Module ADSearchModule
+        Public Enum SearchParent As Integer
+            Domain = 0
+            Forest = 1
+        End Enum
+    End Module
+End Namespace
+
 Friend Class ReportSyncObject
 End Class
 
