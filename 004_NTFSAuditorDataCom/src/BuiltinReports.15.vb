@@ -332,11 +332,11 @@ Partial Public Class BuiltinReports
                 End If
             End If
 
-            If Not IsFormattedDCPath(strGroupHolder, AssignedDomainController) Then
+            If Not ContainsText(strGroupHolder, AssignedDomainController) Then
                 strGroupHolder = AssignedDomainController & "/" & strGroupHolder
             End If
 
-            If Not IsFormattedLDAPPath(strGroupHolder, "LDAP://") Then
+            If Not ContainsText(strGroupHolder, "LDAP://") Then
                 strGroupHolder = "LDAP://" & strGroupHolder
             End If
 

@@ -536,7 +536,7 @@ Partial Public Class BuiltinReports
                 ElseIf Not EDWS5Z Then
                     StoreEffectivePermissionForUserOLEDB(MtFKiZ, AssignedServerName, shareName, folderName, folderPath, accountName, sbPermissionList.ToString, "", "", inheritanceType, "", "", "", False, accountStatus)
                 End If
-            ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.NTFSAuditor_BackEnd_Type.SQLCE35DB Then
+            ElseIf ADConnectionManager.BackEndDatabase = NTFSAuditor_BackEnd_Type.SQLCE35DB Then
                 If IsArrayEmpty(permissions) AndAlso Not EDWS5Z Then
                     StoreEffectivePermissionForUser(MtFKiZ, AssignedServerName, shareName, folderName, folderPath, accountName, "", "", "", accountStatus, inheritanceType, "", "", "", reportedValues)
                 End If
@@ -551,7 +551,7 @@ Partial Public Class BuiltinReports
 
             ' The values collected by the SQL CE writes are joined with ';' and passed to
             ' StoreFolderSecurity once per SID.
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.NTFSAuditor_BackEnd_Type.SQLCE35DB Then
+            If ADConnectionManager.BackEndDatabase = NTFSAuditor_BackEnd_Type.SQLCE35DB Then
                 reportedValue = String.Empty
                 If reportedValues.Count > 0 Then
                     reportedValue = String.Join(";", reportedValues.ToArray)

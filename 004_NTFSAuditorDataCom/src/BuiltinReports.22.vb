@@ -101,7 +101,7 @@ Partial Public Class BuiltinReports
 
                 ' Only groupname is cleared per SID; usersid keeps whatever the previous iteration
                 ' left in it.
-                GetusergroupDomainNameFromSID(sidFilePath, AssignedServerName, groupname, usersid, "")
+                TranslateAccountSid(sidFilePath, AssignedServerName, groupname, usersid, "")
 
                 ' Permission names are separated by "#" and empty segments are skipped. For
                 ' "Read#Write" the stored text is "Read " & vbNewLine & "Write " & vbNewLine.

@@ -486,7 +486,7 @@ Partial Public Class BuiltinReports
             ' list and the value list must stay in step.
             If ADConnectionManager.BackEndDatabase = 0 Then
                 SQLQuery = "INSERT INTO [" & Tablename & "]([TaskName],[Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Permissions],[SID],[Access Control Type],[Inherited],[Object Type],[FullFolderPath]) VALUES (" & [Quotes](ReportName) & "," & [Quotes](strHostName) & "," & [Quotes](strShareName) & "," & [Quotes](StrShareLocalFolderName) & "," & [Quotes](strFolderPath) & "," & [Quotes](strAccountName) & "," & [Quotes](strfinalPermission) & "," & [Quotes](strSID) & "," & [Quotes](straceType) & "," & [Quotes](strIsInherited) & "," & [Quotes](strObjectType) & "," & [Quotes](strFolderName) & ")"
-                temp = ExecuteNonQueryForNTFSDataCom(CurrentPath("PowerSearch.dat"), SQLQuery, "StoreSearchBasicPermission")
+                temp = ExecuteSQL(CurrentPath("PowerSearch.dat"), SQLQuery, "StoreSearchBasicPermission")
             Else
                 SQLQuery = "Insert into [" & ADConnectionManager.GetSQLDBName & "].dbo.[" & Tablename & "] ([TaskName],[Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Permissions],[SID],[Access Control Type],[Inherited],[Object Type],[FullFolderPath]) VALUES (" & [Quotes](ReportName) & "," & [Quotes](strHostName) & "," & [Quotes](strShareName) & "," & [Quotes](StrShareLocalFolderName) & "," & [Quotes](strFolderPath) & "," & [Quotes](strAccountName) & "," & [Quotes](strfinalPermission) & "," & [Quotes](strSID) & "," & [Quotes](straceType) & "," & [Quotes](strIsInherited) & "," & [Quotes](strObjectType) & "," & [Quotes](strFolderName) & ")"
                 temp = ExecuteSQLNonQueryForNTFSDataCom(ADConnectionManager.GetSQLDBName, SQLQuery, "StoreSearchBasicPermission")
@@ -549,7 +549,7 @@ Partial Public Class BuiltinReports
                 End If
                 If Not String.IsNullOrEmpty(strAccountSid) Then
                     Dim varResolvedAccount As New SecurityIdentifier(strAccountSid)
-                    IdentifyAccountDetails(varResolvedAccount, AccountDomainName, strAccountName, strAccounttype, "")
+                    TranslateAccountSid(varResolvedAccount, AccountDomainName, strAccountName, strAccounttype, "")
                     ' A SID that resolves to UNKNOWN_ACCOUNT is logged in the same way as one that
                     ' did not resolve at all.
                     If String.Equals(strAccountName, UNKNOWN_ACCOUNT, StringComparison.InvariantCultureIgnoreCase) Then

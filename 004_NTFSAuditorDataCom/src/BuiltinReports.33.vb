@@ -354,7 +354,7 @@ Partial Public Class BuiltinReports
                     ' On SQLite the long-path message is shortened, and the names are cut to
                     ' 200, 200 and 170 characters before " <message> " is appended. For
                     ' example, a 250-character path keeps its first 170.
-                    If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.enumBackEndDatabase.Sqlite Then
+                    If ADConnectionManager.BackEndDatabase = NTFSAuditor_BackEnd_Type.Sqlite Then
                         If Ex = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
                             Ex = "The specified path, file name, or both are too long."
                         End If

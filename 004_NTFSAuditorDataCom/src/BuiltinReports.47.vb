@@ -442,7 +442,7 @@ Partial Public Class BuiltinReports
             End If
 
             'Get the Effective  permission for the object on the file
-            strWindowsAccountType = GetFileSystemAccessRightsString(ace.FileSystemRights, securityflag, permission)
+            strWindowsAccountType = InterpretAccessMaskBasicRights(ace.FileSystemRights, securityflag, permission)
             ' The inheritance and propagation flags are small flag values, so they fit in a Short.
             strApplyTo = CStr(GetApplyTo(CShort(ace.InheritanceFlags), CShort(ace.PropagationFlags), folderpath))
             If ace.IsInherited = True Then

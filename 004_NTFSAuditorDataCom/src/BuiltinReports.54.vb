@@ -424,8 +424,8 @@ Partial Public Class BuiltinReports
             ' it this call throws and the item is only logged.
             objFileSecurity = File.GetAccessControl(strItemPath, AccessControlSections.Audit Or AccessControlSections.Owner)
             objAuditRules = objFileSecurity.GetAuditRules(True, True, GetType(SecurityIdentifier))
-            GetOwnerName(objFileSecurity, strServerName, strOwner)
-            GetItemType(strItemPath, strItemType)
+            GetFolderOwner(objFileSecurity, strServerName, strOwner)
+            GetInitialPath(strItemPath, strItemType)
             ' The share name comes from the root share, not from the item, so every item in a run
             ' reports the same share. Path.GetFileName keeps the last segment: "srv\Data" gives
             ' "Data".

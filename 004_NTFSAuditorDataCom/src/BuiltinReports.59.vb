@@ -97,11 +97,11 @@ Partial Public Class BuiltinReports
                 Dim DirectoriesCount() As String = Directory.GetDirectories(strFolderPath)
             End If
             objdirsec = Directory.GetAccessControl(strFolderPath)
-            GetOwnerFromDirectorySec(objdirsec, StrServerName, StrFolderOwner)
+            GetFolderOwner(objdirsec, StrServerName, StrFolderOwner)
             ' When DirExists returns False, the rules are walked only if the folder row was added
             ' to MainTable. When it returns True and identical permissions are hidden, nothing is
             ' recorded for this folder.
-            If Not DirExists(strFolderPath) Then
+            If Not IsFolderExists(strFolderPath) Then
                 If StoreFolderProperties(MainTable, StrServerName, StrShareName, StrTargeShareName, strFolderPath, StrFolderOwner, "", "", False) Then
                     GetProcessUserAndGroupsFromAceListWithNestedGroupMembers(StrShareName, StrTargeShareName, strFolderPath, StrServerName, StrFolderOwner, StrDomainName)
                 End If

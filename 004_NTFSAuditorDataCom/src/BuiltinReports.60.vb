@@ -46,7 +46,7 @@ Partial Public Class BuiltinReports
             strShareOwner = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strShareOwner = Path.GetFileName(strShareOwner)
             Dim strAccountDomain As String = String.Empty
-            GetAccountDetailsFromSid(eSecurity.IdentityReference, strServerName, strDomainAndName, Flags, strAccountDomain)
+            TranslateAccountSid(eSecurity.IdentityReference, strServerName, strDomainAndName, Flags, strAccountDomain)
             Dim strAssLocation As String = String.Empty
             If Flags = "User" Then
                 ' A user's own domain is used to find a domain controller, unless it is empty, a
@@ -63,7 +63,7 @@ Partial Public Class BuiltinReports
             blnhasMatches = False
             ' blnhasMatches comes back True when the rights are divided into '#'-separated parts
             ' in strInheritedPermissions.
-            strPermission = GetEffectivePermission(eSecurity.FileSystemRights, blnhasMatches, strInheritedPermissions)
+            strPermission = InterpretAccessMaskBasicRights(eSecurity.FileSystemRights, blnhasMatches, strInheritedPermissions)
             If (blnhasMatches = False) Then
                 ActualUserPermission = strPermission
             Else

@@ -437,7 +437,7 @@ L1:
                 ' is inserted unbracketed, so it must already be a valid table name.
                 strSQL = "INSERT INTO " & strTableName & "([Host Name],[SecShareName],[SecFolderName],[SecFolderPath],[User Name],[Security],[Inherited],[Apply To],[Access Type],[Type(Inherited & Explicit)],[Account Type],[FullFolderPath]) VALUES (" + Quotes(strHostName) + "," + Quotes(strShareName) + "," + Quotes(strFolderName) + "," + Quotes(strFolderPath) + "," + Quotes(strUserName) + "," + Quotes(strSecurity) + "," + Quotes(strInherited) + "," + Quotes(strApplyTo) + "," + Quotes(strAccessType) + "," + Quotes(strTraversalOrder) + "," + Quotes(strAccountType) + "," + Quotes(strFullFolderPath) + ")"
 
-                ExecSQLStatement000(CurrentPath(DatabaseName), strSQL, "StoreBasicFolderSecurityNestedGroups")
+                ExecuteSQL(CurrentPath(DatabaseName), strSQL, "StoreBasicFolderSecurityNestedGroups")
                 blnResult = True
             Else
                 blnResult = StoreBasicFolderSecuritySQLForNestedGroups(strTableName, strHostName, strShareName, strFolderName, strFullFolderPath, strUserName, strSecurity, strInherited, strApplyTo, strAccountType, strAccessType, strTraversalOrder, strExtraInfo, "", blnTrimPath)

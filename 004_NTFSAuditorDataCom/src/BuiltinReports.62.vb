@@ -273,7 +273,7 @@ Partial Public Class BuiltinReports
                 strSQL21 = "INSERT INTO [tblFolders-SOXPermissions] ([Folder Path],[Folder Name],[Group Name],[ManagedBy(Dn)],[E-mail], [FolderManager]) VALUES (" & Quotes(Filepath) & "," & Quotes(Folder) & "," & Quotes(strGroup) & "," & Quotes(strPath) & "," & Quotes(strmail) & ", " & Quotes(straccountType) & ")"
 
 
-                Me.StatusExecuteSQLStatement(Me.CurrentPath(DatabaseName), strSQL21, "SaveSOXPermissionsDetail")
+                Me.ExecuteSQL(Me.CurrentPath(DatabaseName), strSQL21, "SaveSOXPermissionsDetail")
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                 strSQL21 = "Insert into [" & ADConnectionManager.GetSQLTablesName() & mstrReportTableName & TimeStampName & "tblFolders-SOXPermissions] ([Folder Path],[Folder Name],[Group Name],[ManagedBy(Dn)],[E-mail],[FolderManager]) Values(@FolderPath,@FolderName,@GroupName,@ManagedBy,@Email,@FolderManager)"
                 Dim cnSOX As New SqlClient.SqlConnection
@@ -523,7 +523,7 @@ Partial Public Class BuiltinReports
             Else
                 FolderPermsCol = tDirectorySecurity.GetAccessRules(True, True, GetType(SecurityIdentifier))
             End If
-            GetFolderOwnerAndInheritanceDetail(tDirectorySecurity, strHostName, strDirEnvironment)
+            GetFolderOwner(tDirectorySecurity, strHostName, strDirEnvironment)
             If IsInteractive = "N" Then
                 ValidatorInfo.OpenStream.WriteLine(strCurrentFolder)
                 Me.WriteToStatusFile(ValidatorInfo, strCurrentFolder)

@@ -251,7 +251,7 @@ Partial Public Class BuiltinReports
             ' is broken. A folder with no rules at all gives no rows either.
             If lstInheritedAccounts.Count = 0 Then
                 For Each rule As FileSystemAccessRule In objAuthRules
-                    GetAccountDetailsFromSid(rule.IdentityReference, strServerName, strUserName, strAccountType, "")
+                    TranslateAccountSid(rule.IdentityReference, strServerName, strUserName, strAccountType, "")
                     bIsExplicit = False
                     strPermissions = getFilesystemRightsAndPermission(rule.FileSystemRights, bIsExplicit, activePermissions)
                     strApplyTo = GetApplyTo(rule.InheritanceFlags, rule.PropagationFlags, strSubFolderPath)
@@ -444,7 +444,7 @@ Partial Public Class BuiltinReports
         Dim strUserName As String = ""
         Try
             For Each rule As FileSystemAccessRule In objAuthRules
-                GetAccountDetailsFromSid(rule.IdentityReference, strServerName, strUserName, "", "")
+                TranslateAccountSid(rule.IdentityReference, strServerName, strUserName, "", "")
                 ' Only inherited rules add a name. An empty list therefore means every rule on the
                 ' folder is explicit.
                 If rule.IsInherited Then

@@ -184,7 +184,7 @@ Partial Public Class BuiltinReports
             strVulnerabilitiesFolder = System.IO.Path.GetFileName(strVulnerabilitiesFolder)
             For Each objFileSystemAccessRule As FileSystemAccessRule In colFolderPermissionList
 
-                GetTrusteeNameAndObjectType(objFileSystemAccessRule.IdentityReference, strVulnerabilitiesServerPath, strTrustee, strObjectType, "")
+                TranslateAccountSid(objFileSystemAccessRule.IdentityReference, strVulnerabilitiesServerPath, strTrustee, strObjectType, "")
                 ' Only entries whose trustee resolves to UNKNOWN_ACCOUNT (compared without case)
                 ' become report rows. All other entries of the folder are skipped.
                 If String.Equals(strTrustee, UNKNOWN_ACCOUNT, StringComparison.InvariantCultureIgnoreCase) Then
@@ -198,7 +198,7 @@ Partial Public Class BuiltinReports
                     ' Reset for each entry, so the previous entry's value cannot carry over if the
                     ' call leaves it unchanged.
                     blnIsSupported = False
-                    FilerightsFormat = GetFileSystemAccessRightsValue(objFileSystemAccessRule.FileSystemRights, blnIsSupported, strFileSystemAccessRightsCSV)
+                    FilerightsFormat = InterpretAccessMaskBasicRights(objFileSystemAccessRule.FileSystemRights, blnIsSupported, strFileSystemAccessRightsCSV)
                     strApplyDetails = GetApplyTo(objFileSystemAccessRule.InheritanceFlags, objFileSystemAccessRule.PropagationFlags, strPathName)
                     If objFileSystemAccessRule.IsInherited Then
                         strCsvIsInherited = YES

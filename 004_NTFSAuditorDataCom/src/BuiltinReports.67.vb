@@ -78,12 +78,12 @@ Partial Public Class BuiltinReports
             strShareFolderName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strShareFolderName = Path.GetFileName(strShareFolderName)
             For Each subAcRule In acRules
-                iw(subAcRule.IdentityReference, strServerName, strAccountName, strObjectType, "")
+                TranslateAccountSid(subAcRule.IdentityReference, strServerName, strAccountName, strObjectType, "")
                 ' Reset for every rule because it is read after km; otherwise a True left over
                 ' from the previous rule would change how this rule's rights are formatted.
                 blnNeedToCalculateAcessRights = False
                 'Gets access type 
-                granularAccess = km(subAcRule.FileSystemRights, blnNeedToCalculateAcessRights, strInheritType)
+                granularAccess = InterpretAccessMaskBasicRights(subAcRule.FileSystemRights, blnNeedToCalculateAcessRights, strInheritType)
 
                 'gets apply to 
                 strApplyTo = GetApplyTo(subAcRule.InheritanceFlags, subAcRule.PropagationFlags, strObjectPath)

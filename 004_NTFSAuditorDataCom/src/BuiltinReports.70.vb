@@ -197,7 +197,7 @@ Partial Public Class BuiltinReports
 
                 ' This cast holds only because GetAccessRules above asks for SecurityIdentifier;
                 ' requesting NTAccount there would make it throw.
-                iw(CType(access.IdentityReference, System.Security.Principal.SecurityIdentifier), pstrServerName, strAccount, strAccountType, "")
+                TranslateAccountSid(CType(access.IdentityReference, System.Security.Principal.SecurityIdentifier), pstrServerName, strAccount, strAccountType, "")
                 strFullAccess = ix(access.FileSystemRights)
                 fsValue = strFullAccess
                 If access.AccessControlType = AccessControlType.Allow Then
@@ -488,7 +488,7 @@ Partial Public Class BuiltinReports
                     objGroupSID1 = New System.Security.Principal.SecurityIdentifier(strGroupSID)
                     ' The fourth argument receives the account type here, as in the ACL loop,
                     ' which is why the Select below tests type strings.
-                    iw(objGroupSID1, strServerName, strAceAccount, strAceAccountDomain, "")
+                    TranslateAccountSid(objGroupSID1, strServerName, strAceAccount, strAceAccountDomain, "")
 
 
                     ' Unresolved accounts are only logged. The name comparison below then fails

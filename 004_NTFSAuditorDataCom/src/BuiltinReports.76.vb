@@ -96,13 +96,13 @@ Partial Public Class BuiltinReports
 
             For Each accessRule As FileSystemAccessRule In accessRules
 
-                iw(CType(accessRule.IdentityReference, SecurityIdentifier), serverName, accountName, accountType, "")
+                TranslateAccountSid(CType(accessRule.IdentityReference, SecurityIdentifier), serverName, accountName, accountType, "")
 
                 ' Reset for every rule so a True left over from the previous rule cannot
                 ' choose the special-permission branch further down.
                 isSpecialPermission = False
 
-                permissionName = km(accessRule.FileSystemRights, isSpecialPermission, specialPermissions)
+                permissionName = InterpretAccessMaskBasicRights(accessRule.FileSystemRights, isSpecialPermission, specialPermissions)
 
                 ' Both flag enums only use values 0 to 3, so the CShort conversions cannot
                 ' overflow.
@@ -124,13 +124,13 @@ Partial Public Class BuiltinReports
 
                 If (accountType = "Alias") Or (accountType = "Group") Then
                     objectTypeText = "Group"
-                    objectTypeValue = mGlob.ObjectType.GROUPS
+                    objectTypeValue = mGlob.ObjectType.Group
                 ElseIf accountType = "User" Then
                     objectTypeText = "User"
-                    objectTypeValue = mGlob.ObjectType.USERS
+                    objectTypeValue = mGlob.ObjectType.User
                 ElseIf accountType = "Well Known Sid" Then
                     objectTypeText = "Well Known Sid"
-                    objectTypeValue = mGlob.ObjectType.WELL_KNOWN_ACCOUNT
+                    objectTypeValue = mGlob.ObjectType.WellKnownSid
                 End If
 
                 'code added for Object Status.

@@ -281,7 +281,7 @@ Partial Public Class BuiltinReports
             If Not ContainsText(strGroupname, strDomainName) Then
                 strGroupname = strDomainName & "/" & strGroupname
             End If
-            If Not ContainsString(strGroupname, "LDAP://") Then
+            If Not ContainsText(strGroupname, "LDAP://") Then
                 strGroupname = "LDAP://" & strGroupname
             End If
 

@@ -574,4 +574,66 @@ Partial Public Class BuiltinReports
         strDCName = GetDomainController(strDomainName, Nothing, Nothing, Nothing, objDomain, Nothing, Nothing, Nothing)
     End Sub
 
+    ''' <summary>Case-insensitive test of whether strText contains strPart.</summary>
+    Private Function ContainsText(ByVal strText As String, ByVal strPart As String) As Boolean
+        Return strText.ToUpper().Contains(strPart.ToUpper())
+    End Function
+
+    ''' <summary>Runs one statement the report writers built against the SQL Server report database strDatabase.</summary>
+    Private Function ExecuteSQLNonQueryForNTFSDataCom(ByVal strDatabase As String, ByVal strSQL As String, ByVal strFunctionName As String) As Boolean
+        Dim ConnSql As SqlClient.SqlConnection = Nothing
+        Try
+            If HfayH.HYMIw.OpenSQLConnection(ConnSql, strDatabase) Then
+                Using objCmd As New SqlClient.SqlCommand(strSQL, ConnSql)
+                    objCmd.ExecuteNonQuery()
+                    Return True
+                End Using
+            End If
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", strFunctionName)
+        Finally
+            HfayH.HYMIw.CloseSQLConnection(ConnSql, True)
+        End Try
+        Return False
+    End Function
+
+    ''' <summary>StoreFileProperties' SQL Server write: one file or folder row of the main table.</summary>
+    Private Function StoreFileProperties_File(ByVal tableName As String, ByVal hostName As String, ByVal shareName As String, ByVal folderName As String, ByVal folderType As String, ByVal fullPath As String, ByVal ownerName As String, ByVal trimLongPath As Boolean) As Boolean
+        Dim locationPath As String = String.Empty
+        Dim ConnSql As SqlClient.SqlConnection = Nothing
+        Try
+            GetLocationPath(fullPath, locationPath, trimLongPath)
+            If HfayH.HYMIw.OpenSQLConnection(ConnSql, ADConnectionManager.GetSQLDBName()) Then
+                Using objCmd As New SqlClient.SqlCommand("Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & tableName & "([Host Name],[Share Name],[Folder/File Name],[Folder/File Type],[Folder/File Path],[Owner],[Share Path],[Full Path]) values (@p0,@p1,@p2,@p3,@p4,@p5,@p6,@p7)", ConnSql)
+                    AddTextParameters(objCmd, hostName, shareName, folderName, folderType, locationPath, ownerName, strShareUNCPath, fullPath)
+                    objCmd.ExecuteNonQuery()
+                    Return True
+                End Using
+            End If
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "StoreFileProperties_File")
+        Finally
+            HfayH.HYMIw.CloseSQLConnection(ConnSql, True)
+        End Try
+        Return False
+    End Function
+
+    ''' <summary>StoreEffectivePermissionForUserSQL on a connection of its own.</summary>
+    Private Function StoreEffectivePermissionForUserSQL(ByVal tableName As String, ByVal hostName As String, ByVal shareName As String, ByVal folderName As String, ByVal folderPath As String, ByVal userGroupName As String, ByVal effectivePermissions As String, ByVal extraInfo1 As String, ByVal extraInfo2 As String, ByVal accountType As String, ByVal inheritanceType As String, ByVal members As String, ByVal memberType As String, ByVal subGroupMembers As String, ByVal trimLongPath As Boolean) As Boolean
+        Dim ConnSql As SqlClient.SqlConnection = Nothing
+        Try
+            If HfayH.HYMIw.OpenSQLConnection(ConnSql, ADConnectionManager.GetSQLDBName()) Then
+                Return StoreEffectivePermissionForUserSQL(ConnSql, tableName, hostName, shareName, folderName, folderPath, userGroupName, effectivePermissions, extraInfo1, extraInfo2, accountType, inheritanceType, members, memberType, subGroupMembers, trimLongPath)
+            End If
+        Finally
+            HfayH.HYMIw.CloseSQLConnection(ConnSql, True)
+        End Try
+        Return False
+    End Function
+
+    ''' <summary>Writes one effective-permission row queued by StoreEffectivePermissionForUser.</summary>
+    Private Sub StoreFolderSecurity(ByVal strTableName As String, ByVal strQueuedRow As String)
+        WriteBulkEffectivePermissionAsSQLServer(strTableName, strQueuedRow)
+    End Sub
+
 End Class

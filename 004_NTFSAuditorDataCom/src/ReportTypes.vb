@@ -200,6 +200,18 @@ Namespace ADSearch
     End Module
 End Namespace
 
+''' <summary>
+''' Back ends the report code of other versions names beside ADConnectionManager.BackEndDatabase's
+''' two (mGlob.backendDatabase: Access 0, SQL Server 1): SQL CE 3.5 and SQLite are not offered here,
+''' so their branches are never taken.
+''' </summary>
+Public Enum NTFSAuditor_BackEnd_Type As Integer
+    AccessDB = 0
+    SQLServer = 1
+    SQLCE35DB = 2
+    Sqlite = 3
+End Enum
+
 Friend Class ReportSyncObject
 End Class
 
