@@ -456,7 +456,7 @@ Partial Public Class BuiltinReports
                 End If
                 If Not String.IsNullOrEmpty(AssignedDomainController) Then
 
-                    GetAccountADsPath(accountName, accountADsPath)
+                    GetUserADsPath(accountName, accountADsPath)
 
                     If Not String.IsNullOrEmpty(accountADsPath) Then
                         ' When the rights flag is set, the status query passes no explicit

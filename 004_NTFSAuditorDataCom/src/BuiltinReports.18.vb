@@ -166,7 +166,7 @@ Partial Public Class BuiltinReports
                                 ' position. When the columns are created above, those are Members,
                                 ' MemberType and SubGroupMembers, so the order of the column Add
                                 ' calls must not change.
-                                CheckMemberInformation(checkInMember(jj).Item(2), checkInMember(jj).Item(3), checkInMember(jj).Item(4))
+                                WriteGroupMembersToList(checkInMember(jj).Item(2), checkInMember(jj).Item(3), checkInMember(jj).Item(4))
                             Next
                         Else
                             parentFolder = accountAssignedGroup

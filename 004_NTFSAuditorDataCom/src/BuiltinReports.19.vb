@@ -181,7 +181,7 @@ Partial Public Class BuiltinReports
             End If
 
             If (strAcctClassName = "User" AndAlso Not String.IsNullOrEmpty(explicitDomainControllerName)) Then
-                GetAccountStatus(strAcctFriendlyName, strAccount, acctPrincipalName, explicitDomainControllerName, strUserName, strPassword, isUserHasRights)
+                GetUserADsPath(strAcctFriendlyName, strAccount, acctPrincipalName, explicitDomainControllerName, strUserName, strPassword, isUserHasRights)
 
                 If Not String.IsNullOrEmpty(strAccount) Then
 

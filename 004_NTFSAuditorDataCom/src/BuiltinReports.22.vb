@@ -581,9 +581,9 @@ Partial Public Class BuiltinReports
             ' string match. Otherwise it returns False.
             If AssignedServerName = AssignedDomainController Then
                 GetGroupNameFromSID(CurrentGroupSID, AssignedServerName, GroupName)
-                GetADsPathFromName("BUILTIN/ADMINISTRATORS", AdminPath)
+                GetUserADsPath("BUILTIN/ADMINISTRATORS", AdminPath)
                 If AdminPath <> "" Then
-                    GetADsPathFromName(GroupName, GroupPath)
+                    GetUserADsPath(GroupName, GroupPath)
                     If GroupPath <> "" Then
                         GetGroupTokenFrompath(AdminPath, AdminToken)
                         GetGroupTokenFrompath(GroupPath, GroupToken)

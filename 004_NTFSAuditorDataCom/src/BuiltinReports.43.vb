@@ -149,7 +149,7 @@ Partial Public Class BuiltinReports
                     End If
                 End If
 
-                GetFullQualifiedGroupPath(GP, strGroupPath)
+                GetUserADsPath(GP, strGroupPath)
                 ' Every call, including each recursion, enumerates the server's local users again
                 ' to refresh LocalMachineSid.
                 objMachineEntry = New DirectoryEntry(String.Format("WinNT://{0}", Me.AssignedServerName))

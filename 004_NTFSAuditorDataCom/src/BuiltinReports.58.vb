@@ -271,7 +271,7 @@ Partial Public Class BuiltinReports
                                 ' MemberType and SubGroupMembers only because the checks above add
                                 ' the five columns in that order to a table that starts with none.
                                 ' Reordering those blocks changes what is passed here.
-                                AddGroupMemberDetails(CStr(getgrpRow(dsum)(2)), CStr(getgrpRow(dsum)(3)), CStr(getgrpRow(dsum)(4)))
+                                WriteGroupMembersToList(CStr(getgrpRow(dsum)(2)), CStr(getgrpRow(dsum)(3)), CStr(getgrpRow(dsum)(4)))
 
                             Next
 

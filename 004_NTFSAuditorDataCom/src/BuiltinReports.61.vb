@@ -46,7 +46,7 @@ Partial Public Class BuiltinReports
                     ' With fromGroup True the caller passes a directory path directly, so the
                     ' lookup through GetADObjectPathCredUnChecked is skipped.
                     If Not fromGroup Then
-                        GetADObjectPathCredUnChecked(strGrouppath, strTempPath)
+                        GetUserADsPath(strGrouppath, strTempPath)
                     Else
                         strTempPath = strGrouppath
                     End If
@@ -79,7 +79,7 @@ Partial Public Class BuiltinReports
                         ' a group adds no rows. Every other token has its member list expanded
                         ' here.
                         If Not (lGroupToken = 2) And Not (lGroupToken = 517 Or lGroupToken = 515 Or lGroupToken = 516 Or lGroupToken = 514 Or lGroupToken = 513 Or lGroupToken = 518) Then
-                            GetDirectoryEntryFromPath(ep, strTempPath, String.Empty, True, False)
+                            ShowDetailedProgressTrack(ep, strTempPath, String.Empty, True, False)
                             ' When yASZeZ is True, binding uses the current process identity.
                             ' Otherwise it uses OnDZoZ and LfNrPZ. Every bind and status lookup in
                             ' this method follows the same rule.
@@ -313,7 +313,7 @@ Partial Public Class BuiltinReports
                 objRootEntry = New DirectoryEntry(strLdapPath)
             End If
             If objRootEntry IsNot Nothing Then
-                GetDirectoryEntryFromPath(ep, MainGroupName, String.Empty, True, False)
+                ShowDetailedProgressTrack(ep, MainGroupName, String.Empty, True, False)
                 objSearch = New DirectorySearcher(objRootEntry, strFilter)
                 objSearch.SizeLimit = 0
                 objSearch.Filter = strFilter

@@ -46,9 +46,9 @@ Partial Public Class BuiltinReports
             End If
 
 
-            Call GetGroupPathFromGroupName(GroupPath1, strGroupPath, objDCDetails.DomainName, objDCDetails.DCName, objDCDetails.UserName, objDCDetails.Password, blnHasRights)
+            Call GetUserADsPath(GroupPath1, strGroupPath, objDCDetails.DomainName, objDCDetails.DCName, objDCDetails.UserName, objDCDetails.Password, blnHasRights)
             If Not fsTfN AndAlso Not String.IsNullOrEmpty(strGroupPath) Then
-                Call GetUserPathFromUserName(userpath, strUserPath, objDCDetails.DomainName, objDCDetails.DCName, objDCDetails.UserName, objDCDetails.Password, blnHasRights)
+                Call GetUserADsPath(userpath, strUserPath, objDCDetails.DomainName, objDCDetails.DCName, objDCDetails.UserName, objDCDetails.Password, blnHasRights)
                 If (Not String.IsNullOrEmpty(strUserPath)) Then
                     GetGroupTokenFrompath(strGroupPath, blnHasRights, objDCDetails.UserName, objDCDetails.Password, lngGroupToken)
                     GetUserTokenFormPath(strUserPath, blnHasRights, objDCDetails.UserName, objDCDetails.Password, lngUserToken)
@@ -346,13 +346,13 @@ Partial Public Class BuiltinReports
                 Exit Function
             Else
 
-                GetGroupPathFromGroupName("BUILTIN/ADMINISTRATORS", strAdministrators, strDomain, strDomainController, strUserName, strPassword, blnHasRights)
+                GetUserADsPath("BUILTIN/ADMINISTRATORS", strAdministrators, strDomain, strDomainController, strUserName, strPassword, blnHasRights)
                 If strAdministrators = "" Then
                     Exit Function
                 End If
 
 
-                GetUserPathFromUserName(userpath, strUserpath, strDomain, strDomainController, strUserName, strPassword, blnHasRights)
+                GetUserADsPath(userpath, strUserpath, strDomain, strDomainController, strUserName, strPassword, blnHasRights)
                 If strUserpath = "" Then
                     Exit Function
                 End If

@@ -53,8 +53,8 @@ Partial Public Class BuiltinReports
             ' rules must have been read with SecurityIdentifier as the target type. If
             ' strAccountType is empty or any value other than "Alias", "Group", "User" or "Well
             ' Known Sid", no branch below matches. In that case the rule is dropped without error.
-            Me.parent.GetAccountDetails(CType(rule.IdentityReference, SecurityIdentifier), Me.strServerName, strAccountName, strAccountType, "")
-            strRights = Me.parent.GetPermissionText(rule.FileSystemRights)
+            Me.parent.TranslateAccountSid(CType(rule.IdentityReference, SecurityIdentifier), Me.strServerName, strAccountName, strAccountType, "")
+            strRights = Me.parent.InterpretAccessMask(rule.FileSystemRights)
             ' AccessControlType has only Allow and Deny, so the outer Else further down handles
             ' every deny rule.
             If rule.AccessControlType = AccessControlType.Allow Then
@@ -266,8 +266,8 @@ Partial Public Class BuiltinReports
             Dim strAccountType As String = String.Empty
             Dim strAccountName As String = String.Empty
             strRights = String.Empty
-            Me.parent.GetAccountDetails(CType(rule.IdentityReference, SecurityIdentifier), Me.strServerName, strAccountName, strAccountType, "")
-            strRights = Me.parent.GetPermissionText(rule.FileSystemRights)
+            Me.parent.TranslateAccountSid(CType(rule.IdentityReference, SecurityIdentifier), Me.strServerName, strAccountName, strAccountType, "")
+            strRights = Me.parent.InterpretAccessMask(rule.FileSystemRights)
             If rule.AccessControlType = AccessControlType.Allow Then
                 If strAccountType = "Alias" Or strAccountType = "Group" Then
                     If Not Me.dictGroups.ContainsKey(rule.IdentityReference.Value) Then

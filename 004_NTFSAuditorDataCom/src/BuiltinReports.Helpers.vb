@@ -636,4 +636,55 @@ Partial Public Class BuiltinReports
         WriteBulkEffectivePermissionAsSQLServer(strTableName, strQueuedRow)
     End Sub
 
+    ''' <summary>
+    ''' The directory path (LDAP://...) of an account given as "DOMAIN\name" (or "DOMAIN/name"),
+    ''' searched by sAMAccountName on strDCName (else the domain, else the assigned controller),
+    ''' bound with the given account unless blnHasRights. "" when it is not found.
+    ''' </summary>
+    Private Sub GetUserADsPath(ByVal strAccountName As String, ByRef strADsPath As String, Optional ByRef objDomainName As Object = Nothing, Optional ByVal strDCName As String = "", Optional ByVal strUserName As String = "", Optional ByVal strPassword As String = "", Optional ByVal blnHasRights As Boolean = True)
+        Dim strDomain As String = String.Empty
+        Dim strSamName As String = String.Empty
+        strADsPath = String.Empty
+        Try
+            Dim arrParts As String() = strAccountName.Replace("/", "\").Split("\"c)
+            strSamName = arrParts(arrParts.Length - 1)
+            If arrParts.Length > 1 Then strDomain = arrParts(0)
+            If TypeOf objDomainName Is String AndAlso Not String.IsNullOrEmpty(CStr(objDomainName)) Then strDomain = CStr(objDomainName)
+            Dim strServer As String = IIf(Not String.IsNullOrEmpty(strDCName), strDCName, IIf(Not String.IsNullOrEmpty(strDomain), strDomain, AssignedDomainController))
+            Using objRoot As DirectoryServices.DirectoryEntry = IIf(blnHasRights OrElse String.IsNullOrEmpty(strUserName), New DirectoryServices.DirectoryEntry("LDAP://" & strServer), New DirectoryServices.DirectoryEntry("LDAP://" & strServer, strUserName, strPassword))
+                Using objSearcher As New DirectoryServices.DirectorySearcher(objRoot, "(sAMAccountName=" & EscapeLdapFilterValue(strSamName) & ")")
+                    Dim objResult As DirectoryServices.SearchResult = objSearcher.FindOne()
+                    If objResult IsNot Nothing Then strADsPath = objResult.Path
+                End Using
+            End Using
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "GetUserADsPath")
+        End Try
+    End Sub
+
+    ''' <summary>The SID string of an account name ("" when it cannot be translated).</summary>
+    Private Sub GetSidFromAccountName(ByVal strAccountName As String, ByRef strSid As Object, Optional ByRef objLocation As Object = Nothing, Optional ByVal strDCName As String = "", Optional ByVal strUserName As String = "", Optional ByVal strPassword As String = "", Optional ByVal blnHasRights As Boolean = True)
+        Try
+            strSid = New System.Security.Principal.NTAccount(strAccountName.Replace("/", "\")).Translate(GetType(System.Security.Principal.SecurityIdentifier)).Value
+        Catch ex As Exception
+            strSid = String.Empty
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "GetSidFromAccountName")
+        End Try
+    End Sub
+
+    ''' <summary>The account name without its domain: "CORP\jdoe" gives "jdoe".</summary>
+    Private Sub GetSamAccountNameFromName(ByVal strName As String, ByRef strSamAccountName As String)
+        Dim arrParts As String() = strName.Replace("/", "\").Split("\"c)
+        strSamAccountName = arrParts(arrParts.Length - 1)
+    End Sub
+
+    Private mdictUserInfo As New Dictionary(Of String, String)
+
+    ''' <summary>Keeps the resolved name, account type and traversal order of a member found under a nested group, by SID.</summary>
+    Private Sub StoreUserInfo(ByVal strServerName As String, ByVal strUserSid As String, ByVal strUserName As String, ByVal strAccountType As String, ByVal strTraversalOrder As String)
+        SyncLock mdictUserInfo
+            mdictUserInfo(strUserSid) = strServerName & SEPERATOR & strUserName & SEPERATOR & strAccountType & SEPERATOR & strTraversalOrder
+        End SyncLock
+    End Sub
+
 End Class
