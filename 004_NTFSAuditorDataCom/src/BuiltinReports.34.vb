@@ -126,7 +126,7 @@ Partial Public Class BuiltinReports
     Private Function TraverseFolderDetails(ByVal arg As FolderPipeline.FolderWorkItem) As Task
         Try
             If Not (IsNothing(arg)) Then
-                kx(arg.ServerName, arg.FolderName, arg.blnHidePerm, arg.DomainName)
+                GetFolderObjectPermissions(arg.ServerName, arg.FolderName, arg.blnHidePerm, arg.DomainName)
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "TraverseFolderDetails")

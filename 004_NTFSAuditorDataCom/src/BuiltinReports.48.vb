@@ -102,7 +102,7 @@ Partial Public Class BuiltinReports
                         WriteToLog(0, "Domain: " & strDomain & ",GroupName: " & userpath, "Built-in Reports", "GetMembershipForUserFromDC")
                         WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "GetMembershipForUserFromDC")
                     End If
-                    jg(userpath, userGroupPath)
+                    GetUserADsPath(userpath, userGroupPath)
                     If Not String.IsNullOrEmpty(userGroupPath) Then
                         Call GetUserTokenFormPath(userGroupPath, intUsrGrpTyp)
                         If enttyp <> 2 Then
@@ -200,7 +200,7 @@ Partial Public Class BuiltinReports
                         WriteToLog(0, "Domain: " & strDomain & ",GroupName: " & strGrouppath, "Built-in Reports", "GetMembershipForGroupFromDC")
                         WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "GetMembershipForGroupFromDC")
                     End If
-                    jf(strGrouppath, strParGrpPath)
+                    GetUserADsPath(strGrouppath, strParGrpPath)
                     If Not String.IsNullOrEmpty(strParGrpPath) Then
                         Call GetGroupTokenFrompath(strParGrpPath, intGrpTyp)
                         If enttyp <> 2 Then
@@ -281,7 +281,7 @@ Partial Public Class BuiltinReports
                         ' Leaving on a detected loop keeps the current hop in strTraversedPath for
                         ' the caller.
                         If blnLoop = True Then Exit For
-                        blnLoop = Tbp7lZ(sResultSet.Path, strMemberName, strTraversedPath, lstVisited)
+                        blnLoop = GetMemberofGroups(sResultSet.Path, strMemberName, strTraversedPath, lstVisited)
                         If blnLoop = True Then Exit For
                         ' Undoes the append above before the next sibling. Replace removes every
                         ' match: with "A->B->C" and a value of "B", the result is "A->C".
@@ -413,7 +413,7 @@ Partial Public Class BuiltinReports
     Private Function SearchAuditFileDetails(ByVal objOptions As FolderPipeline.FolderWorkItem) As Task
         Try
             If IsNothing(objOptions) = False Then
-                mm(objOptions.ServerName, objOptions.FolderName, objOptions.blnHidePerm)
+                GetFileListedAuditPermission(objOptions.ServerName, objOptions.FolderName, objOptions.blnHidePerm)
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "TraverseAuditDetailsForPowerSearch")

@@ -197,7 +197,7 @@ Partial Public Class BuiltinReports
                     Dim DoaminName As String = String.Empty
                     Dim IsGroupOrUser As String = String.Empty
                     Dim MemberList As New StringBuilder
-                    Call GetTrusteeDetails(Trustee, AssignedServerName, DoaminName, IsGroupOrUser, "")
+                    Call TranslateAccountSid(Trustee, AssignedServerName, DoaminName, IsGroupOrUser, "")
                     ' objEffective is shared class state. Clearing it for each SID keeps the
                     ' members of the previous group from being written under this one.
                     objEffective.Clear()

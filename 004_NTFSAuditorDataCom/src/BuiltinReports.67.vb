@@ -124,7 +124,7 @@ Partial Public Class BuiltinReports
                         End If
                     End If
                     If Not String.IsNullOrEmpty(AssignedDomainController) Then
-                        jg(strAccountName, strDisableADPath)
+                        GetUserADsPath(strAccountName, strDisableADPath)
                         If Not String.IsNullOrEmpty(strDisableADPath) Then
                             ' When yASZeZ is set, the status check gets empty strings instead of
                             ' OnDZoZ and LfNrPZ.

@@ -422,9 +422,9 @@ Partial Public Class BuiltinReports
                 ' When phlDmZ is False, the folder gets its own row through iv, and DjqHGZ runs
                 ' only if iv returns True. When phlDmZ is True and blnHideIdenticalPerms is set,
                 ' the folder gets no row at all.
-                If Not phlDmZ(strFolderPath) Then
+                If Not AllowOnlyNonsecurityAudit(strFolderPath) Then
                     If StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", "", False) Then
-                        Call DjqHGZ(strShareFolderName, strFolderName, strFolderPath, strServerName, strPermissionInfo, StrDomainName)
+                        Call GetProcessUserAndGroupFromAceList(strShareFolderName, strFolderName, strFolderPath, strServerName, strPermissionInfo, StrDomainName)
                     End If
                 Else
 
@@ -540,9 +540,9 @@ Partial Public Class BuiltinReports
                     WriteToStatusFile(ValidatorInfo, strFolderPath)
                 End If
 
-                If Not phlDmZ(strFolderPath) Then
+                If Not AllowOnlyNonsecurityAudit(strFolderPath) Then
                     If StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", "", False) Then
-                        Call DjqHGZ(strShareFolderName, strFolderName, strFolderPath, strServerName, strPermissionInfo, StrDomainName)
+                        Call GetProcessUserAndGroupFromAceList(strShareFolderName, strFolderName, strFolderPath, strServerName, strPermissionInfo, StrDomainName)
                     End If
                 Else
 
@@ -972,7 +972,7 @@ Partial Public Class BuiltinReports
         Try
             If Not IsNothing(folderItem) Then
 
-                hv(folderItem.ServerName, folderItem.FolderName, folderItem.blnHidePerm, folderItem.DomainName)
+                TraversalEffectiveFileAsync(folderItem.ServerName, folderItem.FolderName, folderItem.blnHidePerm, folderItem.DomainName)
 
             End If
         Catch ex As Exception

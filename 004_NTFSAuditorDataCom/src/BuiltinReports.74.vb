@@ -213,7 +213,7 @@ Partial Public Class BuiltinReports
 
                 If Not String.IsNullOrEmpty(AssignedDomainController) Then
 
-                    jg(accountName, accountPath)
+                    GetUserADsPath(accountName, accountPath)
                     If Not String.IsNullOrEmpty(accountPath) Then
                         ' When yASZeZ is set, the status lookup gets an empty user name and
                         ' password instead of the stored ones.

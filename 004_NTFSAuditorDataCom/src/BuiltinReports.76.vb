@@ -150,7 +150,7 @@ Partial Public Class BuiltinReports
                     ' The account status is only looked up when a domain controller is known.
                     ' Otherwise the object type stays plain "User" with no state suffix.
                     If Not String.IsNullOrEmpty(AssignedDomainController) Then
-                        jg(accountName, resolvedAccountName)
+                        GetUserADsPath(accountName, resolvedAccountName)
 
                         'here we getting account name,hence proceed.
                         If Not String.IsNullOrEmpty(resolvedAccountName) Then

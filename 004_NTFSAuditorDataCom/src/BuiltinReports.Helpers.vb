@@ -687,4 +687,33 @@ Partial Public Class BuiltinReports
         End SyncLock
     End Sub
 
+    ''' <summary>Logs the run's closing message and keeps it as the report's status text (strTarget names where it was meant to show).</summary>
+    Public Sub WriteToLog(ByVal aMessage As String, ByVal strTarget As String)
+        WriteToLog(0, aMessage, "Built-in Reports", strTarget)
+        mstrStatusText = aMessage
+    End Sub
+
+    Private Sub WmBcPZ(ByVal strCompletedMessage As String, ByVal strSuffix As String)
+        WriteToLog(strCompletedMessage, "Messagebox")
+    End Sub
+
+    ''' <summary>
+    ''' Whether the group at strGroupPath lists strMemberName (its distinguished name or its
+    ''' CN) in its member attribute; strGroupName gets the group's sAMAccountName.
+    ''' </summary>
+    Private Function N6Ncu(ByVal strGroupPath As String, ByVal strMemberName As String, ByRef strGroupName As String) As Boolean
+        Try
+            Using objGroup As DirectoryServices.DirectoryEntry = IIf(yASZeZ, New DirectoryServices.DirectoryEntry(strGroupPath), New DirectoryServices.DirectoryEntry(strGroupPath, OnDZoZ, LfNrPZ))
+                strGroupName = CStr(objGroup.Properties("sAMAccountName").Value)
+                For Each objMember As Object In objGroup.Properties("member")
+                    Dim strMemberDN As String = CStr(objMember)
+                    If String.Equals(strMemberDN, strMemberName, StringComparison.OrdinalIgnoreCase) OrElse strMemberDN.StartsWith("CN=" & strMemberName & ",", StringComparison.OrdinalIgnoreCase) Then Return True
+                Next
+            End Using
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "N6Ncu")
+        End Try
+        Return False
+    End Function
+
 End Class
