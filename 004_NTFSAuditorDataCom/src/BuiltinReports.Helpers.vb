@@ -716,4 +716,41 @@ Partial Public Class BuiltinReports
         Return False
     End Function
 
+    ''' <summary>
+    ''' The DAC report rows of one folder: its row in the main table (owner) and one row per access
+    ''' rule (account, rights, inherited, applies to, access type) in the permission table. With
+    ''' blnHideIdentical a folder that only carries its parent's rules gets no rule rows.
+    ''' </summary>
+    Private Sub GetACLofDACFolder(ByVal strComputer As String, ByVal strFolderPath As String, ByVal blnHideIdentical As Boolean, ByVal strDomainName As String)
+        Dim strOwner As String = String.Empty
+        Dim strShareName As String = System.IO.Path.GetFileName(GetShareFolderNameFromUNCPath(strShareUNCPath))
+        Dim strFolderName As String = System.IO.Path.GetFileName(strFolderPath.TrimEnd("\"c))
+        Try
+            Dim objSecurity As System.Security.AccessControl.DirectorySecurity = System.IO.Directory.GetAccessControl(strFolderPath)
+            GetFolderOwner(objSecurity, strComputer, strOwner)
+            If Not StoreFolderProperties(MainTable, strComputer, strShareName, strFolderName, strFolderPath, strOwner, String.Empty, String.Empty, False) Then Exit Sub
+            If blnHideIdentical AndAlso AllowOnlyNonsecurityAudit(strFolderPath) Then Exit Sub
+            For Each objRule As System.Security.AccessControl.FileSystemAccessRule In objSecurity.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
+                Dim strAccount As String = objRule.IdentityReference.Value
+                Dim strAccountType As String = String.Empty
+                Dim strApplyTo As String = String.Empty
+                Dim blnSpecial As Boolean
+                Dim strSpecial As String = String.Empty
+                TranslateAccountSid(CType(objRule.IdentityReference, System.Security.Principal.SecurityIdentifier), strComputer, strAccount, strAccountType)
+                GetObjectNameToWhichACLApplies(objRule, strApplyTo)
+                Dim strRights As String = InterpretAccessMaskBasicRights(objRule.FileSystemRights, blnSpecial, strSpecial)
+                If blnSpecial Then strRights = Replace(strSpecial, PERM_SEPERATOR, " " & vbCrLf)
+                WriteReportData(MtFKiZ, strComputer, strShareName, strFolderName, strFolderPath, strAccount, strRights, IIf(objRule.IsInherited, INHERITED, NOTINHERITED), strApplyTo, strAccountType, objRule.AccessControlType.ToString(), objRule.IdentityReference.Value, String.Empty, String.Empty, String.Empty, String.Empty, False, String.Empty)
+            Next
+        Catch ex As Exception
+            StoreFolderProperties(MainTable, strComputer, strShareName & " <" & ex.Message & "> ", strFolderName, strFolderPath & " <" & ex.Message & "> ", strOwner, String.Empty, String.Empty, True)
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "GetACLofDACFolder")
+        End Try
+    End Sub
+
+    ''' <summary>The Access effective-permission row with the account's status text as its account type.</summary>
+    Private Function WriteEffectivePermissionsAccess(ByVal tableName As String, ByVal hostName As String, ByVal shareName As String, ByVal folderName As String, ByVal folderPath As String, ByVal userGroupName As String, ByVal effectivePermissions As String, ByVal extraInfo1 As String, ByVal extraInfo2 As String, ByVal inheritanceType As String, ByVal members As String, ByVal memberType As String, ByVal subGroupMembers As String, ByVal trimLongPath As Boolean, ByVal objectType As String, ByVal accountStatus As String) As Boolean
+        Return StoreEffectivePermissionForUserOLEDB(tableName, hostName, shareName, folderName, folderPath, userGroupName, effectivePermissions, extraInfo1, extraInfo2, inheritanceType, members, memberType, subGroupMembers, trimLongPath, accountStatus)
+    End Function
+
 End Class
