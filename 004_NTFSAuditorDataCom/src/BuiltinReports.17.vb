@@ -43,9 +43,9 @@ Partial Public Class BuiltinReports
                             ' userName is filled ByRef, so it is reset before each call. Only
                             ' members that pass the check are added to the source list and have
                             ' their permissions merged.
-                            If IsUserAllowToAccessShare(fileKey, memberKey, userName) Then
+                            If IsUserMemberOfGroup(fileKey, memberKey, userName) Then
                                 alUsersAndGroups.Add(userName)
-                                AddMemberPermissions(memberKey, fileKey, dicMemberNewFile, dicNewFile)
+                                MergeGroupPermissionToUser(memberKey, fileKey, dicMemberNewFile, dicNewFile)
                             End If
                         Next
                         For Each groupKey As String In dicNewFileLocalUsersAndGroups.Keys
@@ -56,12 +56,12 @@ Partial Public Class BuiltinReports
                             If Not IsGuestAccount(fileKey) Then
                                 If groupKey = "S-1-5-11" Then
                                     alUsersAndGroups.Add("Authenticated Users")
-                                    AddMemberPermissions(groupKey, fileKey, dicFileLocalUsersAndGroups, dicNewFile)
+                                    MergeGroupPermissionToUser(groupKey, fileKey, dicFileLocalUsersAndGroups, dicNewFile)
 
                                 End If
                             End If
                             If groupKey = "S-1-1-0" Then
-                                AddMemberPermissions(groupKey, fileKey, dicFileLocalUsersAndGroups, dicNewFile)
+                                MergeGroupPermissionToUser(groupKey, fileKey, dicFileLocalUsersAndGroups, dicNewFile)
                             End If
                         Next
 
@@ -72,12 +72,12 @@ Partial Public Class BuiltinReports
                             If Not IsGuestAccount(fileKey) Then
                                 If localKey = "S-1-5-11" Then
                                     alUsersAndGroups.Add("Authenticated Users")
-                                    AddMemberPermissions(localKey, fileKey, dicFileLocalUsersAndGroups, dicNewFile)
+                                    MergeGroupPermissionToUser(localKey, fileKey, dicFileLocalUsersAndGroups, dicNewFile)
 
                                 End If
                             End If
                             If localKey = "S-1-1-0" Then
-                                AddMemberPermissions(localKey, fileKey, dicFileLocalUsersAndGroups, dicNewFile)
+                                MergeGroupPermissionToUser(localKey, fileKey, dicFileLocalUsersAndGroups, dicNewFile)
                             End If
                         Next
 

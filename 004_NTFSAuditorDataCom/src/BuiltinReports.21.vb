@@ -449,7 +449,7 @@ Partial Public Class BuiltinReports
                             ' Group membership is only checked for accounts present in dctRec.
                             If dctRec.ContainsKey(stKey) AndAlso IsMemberOfGroup(stKey, strGroupSid, strGroupName) Then
                                 lstGroupNames.Add(strGroupName)
-                                AddGroupPermissionToAccount(strGroupSid, stKey, dctInhNI, dctAccNI)
+                                MergeGroupPermissionToUser(strGroupSid, stKey, dctInhNI, dctAccNI)
                             End If
                         Next
                         For Each strWellKnownSid In dctDataRule.Keys
@@ -457,12 +457,12 @@ Partial Public Class BuiltinReports
                             ' it, so they never inherit its rights.
                             If Not IsGuestAccount(stKey) AndAlso strWellKnownSid = "S-1-5-11" Then
                                 lstGroupNames.Add("Authenticated Users")
-                                AddGroupPermissionToAccount(strWellKnownSid, stKey, dctNTDrive, dctAccNI)
+                                MergeGroupPermissionToUser(strWellKnownSid, stKey, dctNTDrive, dctAccNI)
                             End If
                             ' S-1-1-0 is Everyone. Its rights are merged for every account,
                             ' including guests, but it adds no "Inherited from" line.
                             If strWellKnownSid = "S-1-1-0" Then
-                                AddGroupPermissionToAccount(strWellKnownSid, stKey, dctNTDrive, dctAccNI)
+                                MergeGroupPermissionToUser(strWellKnownSid, stKey, dctNTDrive, dctAccNI)
                             End If
                         Next
                     Else
@@ -471,10 +471,10 @@ Partial Public Class BuiltinReports
                         For Each strSid In dctDataRule.Keys
                             If Not IsGuestAccount(stKey) AndAlso strSid = "S-1-5-11" Then
                                 lstGroupNames.Add("Authenticated Users")
-                                AddGroupPermissionToAccount(strSid, stKey, dctNTDrive, dctAccNI)
+                                MergeGroupPermissionToUser(strSid, stKey, dctNTDrive, dctAccNI)
                             End If
                             If strSid = "S-1-1-0" Then
-                                AddGroupPermissionToAccount(strSid, stKey, dctNTDrive, dctAccNI)
+                                MergeGroupPermissionToUser(strSid, stKey, dctNTDrive, dctAccNI)
                             End If
                         Next
                     End If

@@ -459,9 +459,9 @@ Partial Public Class BuiltinReports
                             ' The user takes on a group's rights only when this membership check
                             ' succeeds. aceDetailsFilefolder then holds the text that goes into
                             ' the inherited-from list.
-                            If getGroupsFromAcelistWellknown(FileFolder_Usersid, filefol_groups, domainControllerinfo, aceDetailsFilefolder) Then
+                            If IsUserMemberOfGroup(FileFolder_Usersid, filefol_groups, domainControllerinfo, aceDetailsFilefolder) Then
                                 arrOfAliases.Add(aceDetailsFilefolder)
-                                GetGroupMember(filefol_groups, FileFolder_Usersid, assetOtherAccounts, assetAllowInheritedPermissionsUser)
+                                MergeGroupPermissionToUser(filefol_groups, FileFolder_Usersid, assetOtherAccounts, assetAllowInheritedPermissionsUser)
                             End If
                         Next
 
@@ -472,11 +472,11 @@ Partial Public Class BuiltinReports
                             If Not IsGuestAccount(FileFolder_Usersid) Then
                                 If wellknownSids = "S-1-5-11" Then
                                     arrOfAliases.Add("Authenticated Users")
-                                    GetGroupMember(wellknownSids, FileFolder_Usersid, assetWellknownAllowNoninherited, assetAllowInheritedPermissionsUser)
+                                    MergeGroupPermissionToUser(wellknownSids, FileFolder_Usersid, assetWellknownAllowNoninherited, assetAllowInheritedPermissionsUser)
                                 End If
                             End If
                             If wellknownSids = "S-1-1-0" Then
-                                GetGroupMember(wellknownSids, FileFolder_Usersid, assetWellknownAllowNoninherited, assetAllowInheritedPermissionsUser)
+                                MergeGroupPermissionToUser(wellknownSids, FileFolder_Usersid, assetWellknownAllowNoninherited, assetAllowInheritedPermissionsUser)
                             End If
                         Next
                     Else
@@ -486,11 +486,11 @@ Partial Public Class BuiltinReports
                             If Not IsGuestAccount(FileFolder_Usersid) Then
                                 If wellknownSids = "S-1-5-11" Then
                                     arrOfAliases.Add("Authenticated Users")
-                                    GetGroupMember(wellknownSids, FileFolder_Usersid, assetWellknownAllowNoninherited, assetAllowInheritedPermissionsUser)
+                                    MergeGroupPermissionToUser(wellknownSids, FileFolder_Usersid, assetWellknownAllowNoninherited, assetAllowInheritedPermissionsUser)
                                 End If
                             End If
                             If wellknownSids = "S-1-1-0" Then
-                                GetGroupMember(wellknownSids, FileFolder_Usersid, assetWellknownAllowNoninherited, assetAllowInheritedPermissionsUser)
+                                MergeGroupPermissionToUser(wellknownSids, FileFolder_Usersid, assetWellknownAllowNoninherited, assetAllowInheritedPermissionsUser)
                             End If
                         Next
                     End If

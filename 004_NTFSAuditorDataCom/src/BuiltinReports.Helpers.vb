@@ -753,4 +753,57 @@ Partial Public Class BuiltinReports
         Return StoreEffectivePermissionForUserOLEDB(tableName, hostName, shareName, folderName, folderPath, userGroupName, effectivePermissions, extraInfo1, extraInfo2, inheritanceType, members, memberType, subGroupMembers, trimLongPath, accountStatus)
     End Function
 
+    ''' <summary>
+    ''' A user takes on what a group (or well-known account) it belongs to is granted or denied:
+    ''' the group's "#"-lists under groupSid & ALLOW, DENY, "$AllowNI" and "$DenyNI" are appended
+    ''' to the user's lists under the same suffixes.
+    ''' </summary>
+    Private Sub MergeGroupPermissionToUser(ByVal strGroupSid As String, ByVal strUserSid As String, ByVal dicGroupPermissions As Dictionary(Of String, String), ByRef dicUserPermissions As Dictionary(Of String, String))
+        Dim strGroupValue As String = Nothing
+        Dim strUserValue As String = Nothing
+        For Each strSuffix As String In New String() {ALLOW, DENY, ALLOW & "NI", DENY & "NI"}
+            If dicGroupPermissions.TryGetValue(strGroupSid & strSuffix, strGroupValue) AndAlso Not String.IsNullOrEmpty(strGroupValue) Then
+                If dicUserPermissions.TryGetValue(strUserSid & strSuffix, strUserValue) Then
+                    dicUserPermissions(strUserSid & strSuffix) = strUserValue & strGroupValue
+                Else
+                    dicUserPermissions.Add(strUserSid & strSuffix, strGroupValue)
+                End If
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Whether the account strUserSid belongs (also through nested groups) to the group
+    ''' strGroupSid: a domain group in the user's domain (through the controller and account in
+    ''' objDomainInfo when given), a BUILTIN group on the report's server. strGroupName gets the
+    ''' group's name.
+    ''' </summary>
+    Private Function IsUserMemberOfGroup(ByVal strUserSid As String, ByVal strGroupSid As String, Optional ByVal objDomainInfo As Object = Nothing, Optional ByRef strGroupName As String = "") As Boolean
+        Try
+            Dim objContext As DirectoryServices.AccountManagement.PrincipalContext
+            Dim objDC As DomainDCInfo = TryCast(objDomainInfo, DomainDCInfo)
+            If strGroupSid.StartsWith("S-1-5-32-") Then
+                objContext = New DirectoryServices.AccountManagement.PrincipalContext(DirectoryServices.AccountManagement.ContextType.Machine, AssignedServerName)
+            ElseIf objDC IsNot Nothing AndAlso Not objDC.IsHasRights Then
+                objContext = New DirectoryServices.AccountManagement.PrincipalContext(DirectoryServices.AccountManagement.ContextType.Domain, objDC.DCName, objDC.UserName, objDC.Password)
+            ElseIf objDC IsNot Nothing Then
+                objContext = New DirectoryServices.AccountManagement.PrincipalContext(DirectoryServices.AccountManagement.ContextType.Domain, objDC.DCName)
+            Else
+                objContext = New DirectoryServices.AccountManagement.PrincipalContext(DirectoryServices.AccountManagement.ContextType.Domain)
+            End If
+            Using objContext
+                Using objGroup As DirectoryServices.AccountManagement.GroupPrincipal = DirectoryServices.AccountManagement.GroupPrincipal.FindByIdentity(objContext, DirectoryServices.AccountManagement.IdentityType.Sid, strGroupSid)
+                    If objGroup Is Nothing Then Return False
+                    strGroupName = objGroup.Name
+                    For Each objMember As DirectoryServices.AccountManagement.Principal In objGroup.GetMembers(True)
+                        If String.Equals(objMember.Sid.Value, strUserSid, StringComparison.OrdinalIgnoreCase) Then Return True
+                    Next
+                End Using
+            End Using
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "IsUserMemberOfGroup")
+        End Try
+        Return False
+    End Function
+
 End Class
