@@ -282,14 +282,14 @@ Partial Public Class BuiltinReports
                                                         Dim processedFolersList As String() = GetAllFoldersForIncludeUpto(enumerator1, True, varlevel.BaseFolder)
                                                         ' A Nothing folder list skips the share silently.
                                                         If Not processedFolersList Is Nothing Then
-                                                            CreateReportBackgroundworkertest2(strTableName1, strTableName2, CLng(0), CLng(0), processedFolersList, True)
+                                                            EnumerateFolders(strTableName1, strTableName2, CLng(0), CLng(0), processedFolersList, True)
                                                         End If
                                                     End If
                                             End Select
                                         Case False
                                             Dim processedFolersList As String() = GetAllFoldersForIncludeUpto(enumerator1, False)
                                             If Not processedFolersList Is Nothing Then
-                                                CreateReportBackgroundworkertest2(strTableName1, strTableName2, CLng(0), CLng(0), processedFolersList, False)
+                                                EnumerateFolders(strTableName1, strTableName2, CLng(0), CLng(0), processedFolersList, False)
                                             End If
                                     End Select
                                 Case Else
@@ -398,9 +398,9 @@ Partial Public Class BuiltinReports
 
                 ' An object with its own permissions is added to the folder lists only when its
                 ' flat report succeeds. Files and folders go to different lists.
-                If Not IsParentFolder(FileObjectpath) Then
+                If Not AllowOnlyNonsecurityAudit(FileObjectpath) Then
 
-                    If CreateFlatReportForUserPermission(MainTable, SharePath, strShareName, StrShareLocalFolderName, strObjectType, FileObjectpath, strSpecialPermissions, False) Then
+                    If StoreFileProperties(MainTable, SharePath, strShareName, StrShareLocalFolderName, strObjectType, FileObjectpath, strSpecialPermissions, False) Then
 
                         If strObjectType = TYPE_FILE Then
                             AddFileToFolders(strShareName, StrShareLocalFolderName, FileObjectpath, SharePath, strModuleName)
@@ -420,9 +420,9 @@ Partial Public Class BuiltinReports
                         strTrusteeSid = SAME_AS_PARENT
                         strIsInherited = YES
 
-                        CreateFlatReportForUserPermission(MainTable, SharePath, strShareName, StrShareLocalFolderName, strObjectType, FileObjectpath, strSpecialPermissions, False)
+                        StoreFileProperties(MainTable, SharePath, strShareName, StrShareLocalFolderName, strObjectType, FileObjectpath, strSpecialPermissions, False)
 
-                        Call WriteFlatReportPermissionEnumerationLevelLevel(MtFKiZ, SharePath, strShareName, StrShareLocalFolderName, FileObjectpath, strTrusteeSid, strAceType, strIsInherited, strAceRight, strObjectType, "", "", "", False, "")
+                        Call StoreFolderSecurity(MtFKiZ, SharePath, strShareName, StrShareLocalFolderName, FileObjectpath, strTrusteeSid, strAceType, strIsInherited, strAceRight, strObjectType, "", "", "", False, "")
 
                     End If
 
@@ -468,7 +468,7 @@ Partial Public Class BuiltinReports
         Dim SQLQuery As String
         Dim Tablename As String
         Try
-            GetFolderFilePath(strFolderName, strFolderPath, False)
+            GetLocationPath(strFolderName, strFolderPath, False)
             ' Brackets are stripped here and added back in the statements below, so
             ' FolderSecurityTable works with or without them. "[Sec]" and "Sec" both end up as
             ' "[Sec]".

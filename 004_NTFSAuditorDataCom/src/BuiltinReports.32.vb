@@ -104,7 +104,7 @@ Partial Public Class BuiltinReports
                     ' TaskFolderPath is derived from FolderPath and goes into the
                     ' SecFolder/FilePath column, while FullFolderPath at the end of the row keeps
                     ' the path exactly as passed in.
-                    SearchAllItemsByAdvancedPermissions_GetSecurableItemPath(FolderPath, TaskFolderPath, False)
+                    GetLocationPath(FolderPath, TaskFolderPath, False)
                     If DbOpenSuccess Then
                         'Create a Recordset and Insert a row for Every record Found
                         strDBQuery = "SELECT * FROM  " & SearchResultTableName & " Where 1=2"

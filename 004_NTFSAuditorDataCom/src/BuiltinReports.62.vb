@@ -35,7 +35,7 @@ Partial Public Class BuiltinReports
             'as the primary key length is just 256 characters. So we need to trim the path
             'before using the Add method
             If ADConnectionManager.BackEndDatabase = 0 Then
-                CheckValidFolderPathLength(strFolderPath, ValidFolderPath, blnTruncateError)
+                GetLocationPath(strFolderPath, ValidFolderPath, blnTruncateError)
                 'check whether valid path length is greater than 240 and the datasource is Access based
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     If blnTruncateError = True Then
@@ -103,7 +103,7 @@ Partial Public Class BuiltinReports
         Dim mstrInsertStatement As String = String.Empty
         Dim mcmdtBasicFolderSec As SqlClient.SqlCommand
         Try
-            CheckValidFolderPathLength(strFolderPath, ValidFolderPath, blnTruncateError)
+            GetLocationPath(strFolderPath, ValidFolderPath, blnTruncateError)
             mstrSQLStatement = "SELECT * FROM [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTable & " Where 1=2"
             If OpenSQLConnection(mcnBasicFolderSec, ADConnectionManager.GetSQLDBName()) Then
                 'SQL based report

@@ -235,7 +235,7 @@ Partial Public Class BuiltinReports
                         ' Account status is added only when a domain controller is known and a SID
                         ' is found. Otherwise the type column stays as set above, e.g. "User".
                         If Not String.IsNullOrEmpty(AssignedDomainController) Then
-                            GetUserNamefromSid(strTrustee, strSid)
+                            GetSidFromAccountName(strTrustee, strSid)
                             If Not String.IsNullOrEmpty(strSid) Then
                                 If Me.yASZeZ Then
                                     objAccountObjectStatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(strSid, "", "", False, Nothing, Nothing)

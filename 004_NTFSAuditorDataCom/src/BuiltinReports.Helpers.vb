@@ -806,4 +806,71 @@ Partial Public Class BuiltinReports
         Return False
     End Function
 
+    ''' <summary>A share folder entry ending in this character stands for the folders under it.</summary>
+    Private Const EndsWithWildcardCharacter As String = "*"
+    Private Const Asterisk As String = "*"
+    ''' <summary>The share-level option value for "this folder only".</summary>
+    Private Const IncludeOnly As String = "IncludeOnly"
+
+    ''' <summary>The trustees a search report looks for (SID to the account names chosen for it).</summary>
+    Private fb As New Dictionary(Of String, List(Of String))
+
+    ''' <summary>A share entry split into the folder before its wildcard and the wildcard character.</summary>
+    Private Class WildcardLevel
+        Public BaseFolder As String = String.Empty
+        Public WildcardChar As String = String.Empty
+    End Class
+
+    Private Function WildcardProcessing(ByVal strShareFolder As String, ByVal blnRecursive As Boolean) As WildcardLevel
+        Dim objLevel As New WildcardLevel
+        If strShareFolder.EndsWith(EndsWithWildcardCharacter) Then
+            objLevel.WildcardChar = EndsWithWildcardCharacter
+            objLevel.BaseFolder = strShareFolder.Substring(0, strShareFolder.Length - EndsWithWildcardCharacter.Length).TrimEnd("\"c)
+        Else
+            objLevel.BaseFolder = strShareFolder
+        End If
+        Return objLevel
+    End Function
+
+    ''' <summary>The folders a share entry stands for: with a wildcard the folders directly under strBaseFolder, else the entry itself.</summary>
+    Private Function GetAllFoldersForIncludeUpto(ByVal strShareFolder As String, ByVal blnWildcard As Boolean, Optional ByVal strBaseFolder As String = "") As String()
+        Try
+            If blnWildcard Then Return System.IO.Directory.GetDirectories(strBaseFolder)
+            Return New String() {strShareFolder}
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "GetAllFoldersForIncludeUpto")
+        End Try
+        Return Nothing
+    End Function
+
+    ''' <summary>Runs the search over each folder of arrFolders as the share being scanned.</summary>
+    Private Sub EnumerateFolders(ByVal strTableName1 As String, ByVal strTableName2 As String, ByVal lngLevel As Long, ByVal lngSubLevel As Long, ByVal arrFolders As String(), ByVal blnWildcard As Boolean)
+        For Each strFolder As String In arrFolders
+            If mblnReportProcessingCancelled Then Exit For
+            strShareUNCPath = strFolder
+            SearchSharedFolderObjectPermission(strFolder, strFolder, mblnHideIdenticalPermissions, mstrReportName)
+        Next
+    End Sub
+
+    ''' <summary>The search over the folders chosen at their sub-folder levels.</summary>
+    Private Sub SearchFileObjectPermissions(ByVal strTableName1 As String, ByVal strTableName2 As String, ByVal lngLevel As Long, ByVal lngSubLevel As Long, ByVal arrFolders As String(), ByVal blnIncludeFiles As Boolean, ByVal blnHidePerm As Boolean, ByVal arrIncludeUpto As Object(), ByVal arrIncludeOnlyon As Object(), ByVal arrIncludeAfter As Object(), ByVal arrIncludeLeaf As Object(), ByVal arrDomains As Object())
+        EnumerateFolders(strTableName1, strTableName2, lngLevel, lngSubLevel, arrFolders, False)
+    End Sub
+
+    ''' <summary>Each share with its sub-folders down to the level chosen for it (arrLevels, by position).</summary>
+    Private Function GetParentFolderPath(ByVal arrShareFolders As Object, ByVal arrLevels As Object, ByVal objEnumLevel As Object, ByRef intIndex As Integer, ByVal blnIncludeRoot As Boolean) As String()
+        Dim lstFolders As New List(Of String)
+        Try
+            For intIndex = 0 To arrShareFolders.Length - 1
+                Dim lstShare As New List(Of String)
+                TraverseSubFolders(CStr(arrShareFolders(intIndex)), CLng(Val(arrLevels(intIndex))), lstShare)
+                If Not blnIncludeRoot AndAlso lstShare.Count > 0 Then lstShare.RemoveAt(0)
+                lstFolders.AddRange(lstShare)
+            Next
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "GetParentFolderPath")
+        End Try
+        Return lstFolders.ToArray()
+    End Function
+
 End Class
