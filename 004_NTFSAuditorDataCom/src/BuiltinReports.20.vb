@@ -295,9 +295,9 @@ Partial Public Class BuiltinReports
                         If dct_Object_Access_Map.ContainsKey(key) Then
                             For Each keyD As String In dct_rf_acc_record_uid_explicit.Keys
                                 rf_acc_Retrived_FullDomainName = String.Empty
-                                If IsCurrentAccMemberOfGroupWithHistory(key, keyD, dThisEntry, rf_acc_Retrived_FullDomainName) Then
+                                If IsUserMemberOfGroup(key, keyD, dThisEntry, rf_acc_Retrived_FullDomainName) Then
                                     rf_acc_Effective_NonExp.Add(rf_acc_Retrived_FullDomainName)
-                                    CheckAndInsertAccountRecord(keyD, key, dct_Local_User_SID, dct_rf_acc_record_uid)
+                                    MergeGroupPermissionToUser(keyD, key, dct_Local_User_SID, dct_rf_acc_record_uid)
                                 End If
                             Next
                         End If
@@ -309,13 +309,13 @@ Partial Public Class BuiltinReports
                             If Not IsGuestAccount(key) Then
                                 If keyD = "S-1-5-11" Then
                                     rf_acc_Effective_NonExp.Add("Authenticated Users")
-                                    CheckAndInsertAccountRecord(keyD, key, dct_WellKnown_SID, dct_rf_acc_record_uid)
+                                    MergeGroupPermissionToUser(keyD, key, dct_WellKnown_SID, dct_rf_acc_record_uid)
                                 End If
                             End If
                             If keyD = "S-1-1-0" Then
                                 ' Everyone is recorded as a grant but adds no "Inherited from"
                                 ' line.
-                                CheckAndInsertAccountRecord(keyD, key, dct_WellKnown_SID, dct_rf_acc_record_uid)
+                                MergeGroupPermissionToUser(keyD, key, dct_WellKnown_SID, dct_rf_acc_record_uid)
                             End If
                         Next
                     Else
@@ -323,11 +323,11 @@ Partial Public Class BuiltinReports
                             If Not IsGuestAccount(key) Then
                                 If keyD = "S-1-5-11" Then
                                     rf_acc_Effective_NonExp.Add("Authenticated Users")
-                                    CheckAndInsertAccountRecord(keyD, key, dct_WellKnown_SID, dct_rf_acc_record_uid)
+                                    MergeGroupPermissionToUser(keyD, key, dct_WellKnown_SID, dct_rf_acc_record_uid)
                                 End If
                             End If
                             If keyD = "S-1-1-0" Then
-                                CheckAndInsertAccountRecord(keyD, key, dct_WellKnown_SID, dct_rf_acc_record_uid)
+                                MergeGroupPermissionToUser(keyD, key, dct_WellKnown_SID, dct_rf_acc_record_uid)
                             End If
                         Next
                     End If
@@ -484,13 +484,13 @@ Partial Public Class BuiltinReports
 
         Try
             'See How much space is required for the SID 
-            Result = y2Dzu(systemname, username,
+            Result = LookupAccountName(systemname, username,
              lpSid, dwSidLen, Nothing, dwDnLen, intPeUse)
             'Allocate space to accept the SID 
             lpSid2 = Marshal.AllocHGlobal(dwSidLen)
             sbSID.EnsureCapacity(dwDnLen)
             'Now Get the SID 
-            Result = y2Dzu(systemname, username,
+            Result = LookupAccountName(systemname, username,
              lpSid2, dwSidLen, Space(dwDnLen), dwDnLen, intPeUse)
             ' Only a successful second call is converted; otherwise strOwner stays empty.
             If Result = True Then
@@ -519,13 +519,13 @@ Partial Public Class BuiltinReports
                 If CheckSessionStatus(systemname, IsInteractive) Then
                     If IsRegistryAccessAllowed(systemname, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") Then
                         'See How much space is required for the SID 
-                        Result = y2Dzu(systemname, username,
+                        Result = LookupAccountName(systemname, username,
                    lpSid, dwSidLen, Nothing, dwDnLen, intPeUse)
                         'Allocate space to accept the SID 
                         lpSid2 = Marshal.AllocHGlobal(dwSidLen)
                         sbSID.EnsureCapacity(dwDnLen)
                         'Now Get the SID 
-                        Result = y2Dzu(systemname, username,
+                        Result = LookupAccountName(systemname, username,
                    lpSid2, dwSidLen, Space(dwDnLen), dwDnLen, intPeUse)
                         If Result = True Then
                             If ConvertSidToStringSid(lpSid2, ptrSid) Then

@@ -873,4 +873,60 @@ Partial Public Class BuiltinReports
         Return lstFolders.ToArray()
     End Function
 
+    ''' <summary>
+    ''' Writes the row of one account (strAccountKey) of the specific-users effective report: its
+    ''' effective permissions from dicPermissions by the two passes the other effective reports
+    ''' use (inherited allow less inherited deny, added to the explicit allow, less the explicit
+    ''' deny), with the sources it got them from.
+    ''' </summary>
+    Private Sub EnumerateAllAppliesToUserPermission(ByVal dicPermissions As Dictionary(Of String, String), ByVal strDomainForPermissions As String, ByVal strObjectType As String, ByVal strAccountKey As String, ByVal strDomainName As String, ByVal strServerName As String, ByVal strObjectPath As String, ByVal strInheritedFrom As String, ByVal dicObjectAccessMap As Dictionary(Of String, String), ByVal strAccessLevel As String)
+        Dim strAllow As String = Nothing, strDeny As String = Nothing, strAllowNI As String = Nothing, strDenyNI As String = Nothing
+        Dim strFirstPass As String = String.Empty, strEffective As String = String.Empty
+        Dim strAccountName As String = strAccountKey
+        Dim strAccountType As String = String.Empty
+        dicPermissions.TryGetValue(strAccountKey & ALLOW, strAllow)
+        dicPermissions.TryGetValue(strAccountKey & DENY, strDeny)
+        dicPermissions.TryGetValue(strAccountKey & ALLOW & "NI", strAllowNI)
+        dicPermissions.TryGetValue(strAccountKey & DENY & "NI", strDenyNI)
+        ComputeEffectivePermissions(strAllow, strDeny, strFirstPass)
+        ComputeEffectivePermissions(strAllowNI & strFirstPass, strDenyNI, strEffective)
+        Try
+            TranslateAccountSid(New System.Security.Principal.SecurityIdentifier(strAccountKey), strServerName, strAccountName, strAccountType)
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "EnumerateAllAppliesToUserPermission")
+        End Try
+        WriteReportData(MtFKiZ, strServerName, System.IO.Path.GetFileName(GetShareFolderNameFromUNCPath(strShareUNCPath)), System.IO.Path.GetFileName(strObjectPath), strObjectPath, strAccountName, Replace(strEffective, PERM_SEPERATOR, " " & vbCrLf), strInheritedFrom, String.Empty, strObjectType, strAccessLevel, strAccountKey, String.Empty, String.Empty, String.Empty, String.Empty, False, String.Empty)
+    End Sub
+
+    ''' <summary>The rows of the accounts in dicAccounts (local or well-known) that hold permissions of their own.</summary>
+    Private Sub GetAccountsByTrusteeType(ByVal dicAccounts As Dictionary(Of String, String), ByVal strObjectType As String, ByVal strDomainForPermissions As String, ByVal dicPermissions As Dictionary(Of String, String), ByVal strDomainName As String, ByVal strServerName As String, ByVal strObjectPath As String, ByVal dicObjectAccessMap As Dictionary(Of String, String), ByVal strAccessLevel As String)
+        For Each strAccountKey As String In dicAccounts.Keys
+            If dicPermissions.ContainsKey(strAccountKey & ALLOW) OrElse dicPermissions.ContainsKey(strAccountKey & ALLOW & "NI") Then
+                EnumerateAllAppliesToUserPermission(dicPermissions, strDomainForPermissions, strObjectType, strAccountKey, strDomainName, strServerName, strObjectPath, "Explicitly assigned", dicObjectAccessMap, strAccessLevel)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>The name of the account with the SID string strSid ("" when it cannot be resolved).</summary>
+    Private Sub GetGroupNameFromSID(ByVal strSid As String, ByVal strServerName As String, ByRef strGroupName As String)
+        Dim strAccountType As String = String.Empty
+        Try
+            TranslateAccountSid(New System.Security.Principal.SecurityIdentifier(strSid), strServerName, strGroupName, strAccountType)
+        Catch ex As Exception
+            strGroupName = String.Empty
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "GetGroupNameFromSID")
+        End Try
+    End Sub
+
+    ''' <summary>True when the item's audit entries are all inherited from its parent.</summary>
+    Private Function IsAuditSameAsParent(ByVal strPath As String) As Boolean
+        Dim objSecurity As System.Security.AccessControl.FileSecurity = System.IO.File.GetAccessControl(strPath, System.Security.AccessControl.AccessControlSections.Audit)
+        Return Not objSecurity.AreAuditRulesProtected AndAlso objSecurity.GetAuditRules(True, False, GetType(System.Security.Principal.SecurityIdentifier)).Count = 0
+    End Function
+
+    ''' <summary>The server of the share being scanned.</summary>
+    Private Sub GetServerName(ByVal objSecurity As Object, ByVal strUserName As String, ByRef strServerName As String)
+        strServerName = GetServerNameFromUNCPath(strShareUNCPath)
+    End Sub
+
 End Class
