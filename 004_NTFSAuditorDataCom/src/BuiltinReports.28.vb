@@ -335,7 +335,7 @@ Partial Public Class BuiltinReports
             For Each strKey As String In HoldingKeys.ToList()
                 Dim strValue As String = String.Empty
                 HoldingPermissions.TryGetValue(strKey, strValue)
-                HoldingPermissions(strKey) = GetExactPermissions(strValue)
+                HoldingPermissions(strKey) = RemoveDuplicatePermissions(strValue)
             Next
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "FilterExactPermissions")

@@ -434,7 +434,7 @@ SkipSingleFolder1:
             ' Stored permissions are "#"-separated. Empty parts are dropped and repeats are kept
             ' once in first-seen order, so "Read#Write##Read" gives Read, Write.
             StoredPermissionArray = StoredPermissions.Split(sk, StringSplitOptions.RemoveEmptyEntries)
-            If Not IsAllpermission(StoredPermissionArray) Then
+            If Not IsFullControlPermission(StoredPermissionArray) Then
                 For Each Permission As String In StoredPermissionArray
                     If Not String.IsNullOrEmpty(Permission) Then
                         If Not CurrentPresentPermissions.Contains(Permission) Then

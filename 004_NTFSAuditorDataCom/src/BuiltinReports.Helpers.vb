@@ -929,4 +929,61 @@ Partial Public Class BuiltinReports
         strServerName = GetServerNameFromUNCPath(strShareUNCPath)
     End Sub
 
+    ''' <summary>
+    ''' Checks that the permissions of a file or folder (blnIsFolder) of the validated share can be
+    ''' read; a failure is logged and sets blnValidationFailed.
+    ''' </summary>
+    Private Sub ValidateFolderPathPermissions(ByVal strPath As String, ByRef blnValidationFailed As Boolean, ByVal blnIsFolder As Boolean)
+        Try
+            If blnIsFolder Then
+                System.IO.Directory.GetAccessControl(strPath)
+            Else
+                System.IO.File.GetAccessControl(strPath)
+            End If
+        Catch ex As Exception
+            blnValidationFailed = True
+            WriteToLog(Err.Number, strPath & ": " & ex.Message, "Built-in Reports", "ValidateFolderPathPermissions")
+        End Try
+    End Sub
+
+    ''' <summary>The "#"-list of permissions kept for an account (by SID) during the search.</summary>
+    Private Sub GetStoredPermission(ByVal strSid As String, ByVal strDomainName As String, ByRef strPermission As String)
+        Dim lstPermissions As List(Of String) = Nothing
+        strPermission = String.Empty
+        If mdictFolderPermissions.TryGetValue(strSid, lstPermissions) AndAlso lstPermissions.Count > 0 Then
+            strPermission = String.Join(PERM_SEPERATOR, lstPermissions) & PERM_SEPERATOR
+        End If
+    End Sub
+
+    ''' <summary>Adds the paths of lstFrom not yet in lstTo.</summary>
+    Private Sub CollectKeyPaths(ByVal lstFrom As List(Of String), ByRef lstTo As List(Of String))
+        For Each strPath As String In lstFrom
+            If Not lstTo.Contains(strPath) Then lstTo.Add(strPath)
+        Next
+    End Sub
+
+    Private mlstItemsWithOwnPermissions As New List(Of String)
+    Private mlstFoldersWithOwnPermissions As New List(Of String)
+
+    ''' <summary>Notes a file of the search whose permissions differ from its folder's.</summary>
+    Private Sub AddFileToFolders(ByVal strShareName As String, ByVal strFolderName As String, ByVal strPath As String, ByVal strSharePath As String, ByVal strModuleName As String)
+        If Not mlstItemsWithOwnPermissions.Contains(strPath) Then mlstItemsWithOwnPermissions.Add(strPath)
+    End Sub
+
+    ''' <summary>Notes a folder of the search whose permissions differ from its parent's.</summary>
+    Private Sub AddFileToFolders_ToParentReport(ByVal strShareName As String, ByVal strFolderName As String, ByVal strPath As String, ByVal strSharePath As String, ByVal strModuleName As String)
+        If Not mlstFoldersWithOwnPermissions.Contains(strPath) Then mlstFoldersWithOwnPermissions.Add(strPath)
+    End Sub
+
+    ''' <summary>The special (non-basic) rights the object's access rules grant, as a "#"-list.</summary>
+    Private Sub GETALLPARENTFOLDERS(ByVal objSecurity As System.Security.AccessControl.FileSystemSecurity, ByVal strSharePath As String, ByRef strSpecialPermissions As String)
+        Dim blnSpecial As Boolean
+        Dim strSpecial As String = String.Empty
+        For Each objRule As System.Security.AccessControl.FileSystemAccessRule In objSecurity.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
+            InterpretAccessMaskBasicRights(objRule.FileSystemRights, blnSpecial, strSpecial)
+            If blnSpecial Then strSpecialPermissions &= strSpecial
+        Next
+        strSpecialPermissions = RemoveDuplicatePermissions(strSpecialPermissions)
+    End Sub
+
 End Class
