@@ -565,7 +565,7 @@ Partial Public Class BuiltinReports
             If AssignedServerName = AssignedDomainController Then
                 CheckForresultPath("BUILTIN/ADMINISTRATORS", AdminsgroupPath)
                 If AdminsgroupPath <> "" Then
-                    CheckForUserResultPath(userpath, sUserPath)
+                    GetUserADsPath(userpath, sUserPath)
                     If sUserPath <> "" Then
                         GetGroupTokenFrompath(AdminsgroupPath, token1)
                         GetUserTokenFormPath(sUserPath, token2)
@@ -627,7 +627,7 @@ Partial Public Class BuiltinReports
         Try
             ' A GroupPath that does not already name AssignedServerName is reduced to its group
             ' name and bound on AssignedServerName instead.
-            If Not CheckForserverpath(GroupPath, AssignedServerName) Then
+            If Not ContainsText(GroupPath, AssignedServerName) Then
                 GetGroupName(GroupPath, grpName)
                 groupEntry = New System.DirectoryServices.DirectoryEntry(namspace & AssignedServerName & "/" & grpName)
 
@@ -649,7 +649,7 @@ Partial Public Class BuiltinReports
 
                     ' The nested search runs only after the direct check fails, and it may add to
                     ' strtraversedpath.
-                    If IsNestedGroupMemberShip(GroupPath, userpath, strtraversedpath) = True Then
+                    If CheckNestedGroupMemberShip(GroupPath, userpath, strtraversedpath) = True Then
                         isGroupval = True
                     End If
                 End If

@@ -79,7 +79,7 @@ Partial Public Class BuiltinReports
                         PopulateFilePermissions(strShareName, strShareFolderName, strFilePath, Username, strServerName)
 
                     Else
-                        PopulateFolderPermissions(strShareName, strShareFolderName, strFilePath, Username, strServerName)
+                        PopulateFilePermissions(strShareName, strShareFolderName, strFilePath, Username, strServerName)
                     End If
                 End If
 

@@ -463,7 +463,7 @@ Partial Public Class BuiltinReports
                     If strItemType = TYPE_FILE Then
                         ListFileAuditEntries(strShareName, strItemName, strItemPath, strServerName, strOwner)
                     Else
-                        ListFolderAuditEntries(strShareName, strItemName, strItemPath, strServerName, strOwner)
+                        ListFileAuditEntries(strShareName, strItemName, strItemPath, strServerName, strOwner)
                     End If
                 End If
             ElseIf Not blnHidePerm Then

@@ -358,7 +358,7 @@ Partial Public Class BuiltinReports
                                     ' "Inherited from:Admins", with no space after the colon.
                                     TraversalOrder = INHERITEDFRO & GroupName
                                     StoreFolderSecurity(MtFKiZ, ServerName, ShareName, ShareFolderName, ShareFolderPath, DomainandName, Permissions, Inherited, ApplyTo, strAccountType, AccessType, "", TraversalOrder, False)
-                                    GetActualDACLMemberPermissionsAndApplicationLevel(ServerName, strUserSidValue, DomainandName, strAccountType, TraversalOrder)
+                                    StoreUserInfo(ServerName, strUserSidValue, DomainandName, strAccountType, TraversalOrder)
                                 ElseIf (tmpbuf.SidUsage = 2) And (tmpbuf.SidUsage <> 5) Then
                                     ' Each nested group extends the chain, e.g. "Inherited
                                     ' from:Admins" with member "DOM\Ops" gives "Inherited
@@ -431,7 +431,7 @@ Partial Public Class BuiltinReports
                             TraversalOrder = INHERITEDFRO & GroupName
                             StoreFolderSecurity(MtFKiZ, ServerName, ShareName, ShareFolderName, ShareFolderPath, DomainandName, Permissions, Inherited, ApplyTo, strAccountType, AccessType, "", TraversalOrder, False)
 
-                            GetActualDACLMemberPermissionsAndApplicationLevel(ServerName, strUserSidValue, DomainandName, strAccountType, TraversalOrder)
+                            StoreUserInfo(ServerName, strUserSidValue, DomainandName, strAccountType, TraversalOrder)
 
                         ElseIf (tmpbuf.SidUsage = 2) And (tmpbuf.SidUsage <> 5) Then
                             If (Not String.IsNullOrEmpty(TraversalOrder)) Then

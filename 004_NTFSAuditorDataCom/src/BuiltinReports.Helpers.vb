@@ -986,4 +986,94 @@ Partial Public Class BuiltinReports
         strSpecialPermissions = RemoveDuplicatePermissions(strSpecialPermissions)
     End Sub
 
+    ''' <summary>The directory path of an account name (see GetUserADsPath).</summary>
+    Private Sub CheckForresultPath(ByVal strName As String, ByRef strPath As String)
+        GetUserADsPath(strName, strPath)
+    End Sub
+
+    ''' <summary>The path of a local account or group on strServerName: "srv/name" for the WinNT provider.</summary>
+    Private Sub CheckForresultPath(ByVal strName As String, ByVal strServerName As String, ByRef strPath As String)
+        Dim arrParts As String() = strName.Replace("/", "\").Split("\"c)
+        strPath = strServerName & "/" & arrParts(arrParts.Length - 1)
+    End Sub
+
+    ''' <summary>The applied-policy rows of one folder of the share strSharePath.</summary>
+    Private Sub GetGroupFilePath(ByVal strSharePath As String, ByVal strFolder As String, ByVal blnIncludeFiles As Boolean, ByVal strDomainName As String)
+        GetACLofDACFolder(GetServerNameFromUNCPath(strSharePath), strFolder, False, strDomainName)
+    End Sub
+
+    ''' <summary>GetGroupFilePath for every folder below strFolder.</summary>
+    Private Sub ProcessDirectory(ByVal blnSubFolders As Boolean, ByVal strFolder As String, ByVal strSharePath As String, ByVal blnIncludeFiles As Boolean, ByVal strDomainName As String)
+        For Each strSubFolder As String In System.IO.Directory.GetDirectories(strFolder)
+            If mblnReportProcessingCancelled Then Exit For
+            GetGroupFilePath(strSharePath, strSubFolder, blnIncludeFiles, strDomainName)
+            If blnSubFolders Then ProcessDirectory(blnSubFolders, strSubFolder, strSharePath, blnIncludeFiles, strDomainName)
+        Next
+    End Sub
+
+    ''' <summary>The folders listed (one a line) in the file strListFile, at most lngCount of them.</summary>
+    Private Sub FindFolders(ByVal strListFile As String, ByVal lngCount As Long, ByRef lstFolders As List(Of String))
+        For Each strLine As String In System.IO.File.ReadAllLines(strListFile)
+            If lstFolders.Count >= lngCount Then Exit For
+            If strLine.Trim() <> "" Then lstFolders.Add(strLine.Trim())
+        Next
+    End Sub
+
+    ''' <summary>Whether an account is one the report was asked for: any when no accounts were chosen.</summary>
+    Private Function CheckAccountInMainTable(ByVal strTableName As String, ByVal strAccount As String, ByVal strShareName As String, ByVal strFolderName As String, ByVal strPath As String, ByVal strServerName As String, ByVal strObjectType As String, ByVal strExtraInfo As String) As Boolean
+        Return fb.Count = 0 OrElse fb.ContainsKey(strAccount)
+    End Function
+
+    ''' <summary>The "same as parent" search row of an item that only inherits.</summary>
+    Private Sub PopulateDBWithBasicAccounts(ByVal strExcludedInheritance As String, ByVal strShareName As String, ByVal strFolderName As String, ByVal strPath As String, ByVal strAccount As String, ByVal strInheritanceType As String, ByVal strExtra1 As String, ByVal strExtra2 As String, ByVal strPropagate As String, ByVal strObjectType As String)
+        StoreSearchCompactedPermissions(strAccount, strShareName, strFolderName, strPath, GetServerNameFromUNCPath(strPath), strExcludedInheritance, String.Empty, strInheritanceType, strPropagate, strObjectType)
+    End Sub
+
+    ''' <summary>The search rows of one account's own access rules on a file or folder.</summary>
+    Private Sub PopulateFilePermissions(ByVal strShareName As String, ByVal strFolderName As String, ByVal strPath As String, ByVal strAccountSid As String, ByVal strServerName As String)
+        Dim blnSpecial As Boolean
+        Dim strSpecial As String = String.Empty
+        Dim objSecurity As System.Security.AccessControl.FileSecurity = System.IO.File.GetAccessControl(strPath)
+        For Each objRule As System.Security.AccessControl.FileSystemAccessRule In objSecurity.GetAccessRules(True, False, GetType(System.Security.Principal.SecurityIdentifier))
+            If String.Equals(objRule.IdentityReference.Value, strAccountSid, StringComparison.OrdinalIgnoreCase) Then
+                Dim strRights As String = InterpretAccessMaskBasicRights(objRule.FileSystemRights, blnSpecial, strSpecial)
+                If blnSpecial Then strRights = strSpecial
+                StoreSearchCompactedPermissions(strAccountSid, strShareName, strFolderName, strPath, strServerName, strRights, strAccountSid, IIf(objRule.AccessControlType = System.Security.AccessControl.AccessControlType.Allow, ALLOW_ONLY, DENY_ONLY), NO, String.Empty)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>The members of a local group found through the domain, for a member given by SID.</summary>
+    Private Function GetLocalGroupMemberFromDC(ByVal node As DirectoryServices.DirectoryEntry, ByVal act As DirectoryServices.DirectoryEntry, ByVal parentEntry As DirectoryServices.DirectoryEntry, ByVal objSid As System.Security.Principal.SecurityIdentifier, ByVal depth As Integer, ByVal strServerName As String, Optional ByVal IsSubGroupEnabled As Boolean = False) As Object
+        Return GetGroupMembersFromDcForGroup(node, act, parentEntry, objSid.Value, depth, strServerName, IsSubGroupEnabled)
+    End Function
+
+    ''' <summary>The folder of an audit report item (file or folder) as a main-table row.</summary>
+    Private Function InsertAuditItem(ByVal strTableName As String, ByVal strServerName As String, ByVal strShareName As String, ByVal strItemName As String, ByVal strItemPath As String, ByVal strOwner As String, ByVal strItemType As String, ByVal strExtraInfo As String) As Boolean
+        Return StoreFileProperties(strTableName, strServerName, strShareName, strItemName, strItemType, strItemPath, strOwner, False)
+    End Function
+
+    ''' <summary>One audit entry row of an item: the account, what is audited and whether it is inherited.</summary>
+    Private Function InsertAuditEntry(ByVal strAccountName As String, ByVal strShareName As String, ByVal strItemName As String, ByVal strItemPath As String, ByVal strServerName As String, ByVal strAuditAccess As String, ByVal strAuditType As String, ByVal strApplyTo As String, ByVal strIsInherited As String, ByVal strItemType As String) As Boolean
+        Return WriteReportData(MtFKiZ, strServerName, strShareName, strItemName, strItemPath, strAccountName, strAuditAccess, strIsInherited, strApplyTo, strItemType, strAuditType, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, False, String.Empty)
+    End Function
+
+    ''' <summary>The audit entries (SACL) of a file or folder, one row each.</summary>
+    Private Sub ListFileAuditEntries(ByVal strShareName As String, ByVal strItemName As String, ByVal strItemPath As String, ByVal strServerName As String, ByVal strOwner As String)
+        Dim objSecurity As System.Security.AccessControl.FileSecurity = System.IO.File.GetAccessControl(strItemPath, System.Security.AccessControl.AccessControlSections.Audit)
+        For Each objRule As System.Security.AccessControl.FileSystemAuditRule In objSecurity.GetAuditRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
+            Dim strAccount As String = objRule.IdentityReference.Value
+            Dim strAccountType As String = String.Empty
+            Dim strItemType As String = String.Empty
+            TranslateAccountSid(CType(objRule.IdentityReference, System.Security.Principal.SecurityIdentifier), strServerName, strAccount, strAccountType)
+            GetInitialPath(strItemPath, strItemType)
+            InsertAuditEntry(strAccount, strShareName, strItemName, strItemPath, strServerName, InterpretAccessMask(objRule.FileSystemRights), objRule.AuditFlags.ToString(), String.Empty, IIf(objRule.IsInherited, YES, NO), strItemType)
+        Next
+    End Sub
+
+    ''' <summary>The part of strFolderPath below the share being scanned.</summary>
+    Private Sub GetRemainingPath(ByVal strFolderPath As String, ByRef strRemainingPath As String)
+        strRemainingPath = IIf(strFolderPath.StartsWith(strShareUNCPath, StringComparison.OrdinalIgnoreCase), strFolderPath.Substring(strShareUNCPath.Length).TrimStart("\"c), strFolderPath)
+    End Sub
+
 End Class

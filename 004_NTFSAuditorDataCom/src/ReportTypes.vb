@@ -212,6 +212,13 @@ Public Enum NTFSAuditor_BackEnd_Type As Integer
     Sqlite = 3
 End Enum
 
+''' <summary>
+''' The base BuiltinReports.79.vb (a fragment of another version of the collector) gives the class;
+''' the collector uses nothing of it.
+''' </summary>
+Public Class Background
+End Class
+
 Friend Class ReportSyncObject
 End Class
 
