@@ -125,11 +125,11 @@ Partial Public Class BuiltinReports
                 Exit Function
             End If
             ' An empty strGroupPath or UserHolder skips every check, so the result is False.
-            TraverseGroupPathToformatDCgroupPath(GroupPath1, strGroupPath)
+            GetUserADsPath(GroupPath1, strGroupPath)
 
             If Not bolIsDCUnavailable Then
                 If Not String.IsNullOrEmpty(strGroupPath) Then
-                    TraverseUserPathToformatUserpath(userpath, UserHolder)
+                    GetUserADsPath(userpath, UserHolder)
                     If Not String.IsNullOrEmpty(UserHolder) Then
                         GetGroupTokenFrompath(strGroupPath, lngGroupToken)
                         GetUserTokenFormPath(UserHolder, lngUserToken)

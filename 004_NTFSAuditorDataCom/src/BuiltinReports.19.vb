@@ -768,7 +768,7 @@ Partial Public Class BuiltinReports
                         strGroupFullName = adsPerformanceAnalyzeruser.Path()
                         strGroupFullName = Trim(strGroupFullName.Replace(GroupProvider, ""))
                         If IsLocalGroup(strGroupFullName) Then
-                            If GetUserMembershipFromLocalgroups(strGroupFullName, userDomain, strFullPath) Then
+                            If GetMembershipForLocalGroups(strGroupFullName, userDomain, strFullPath) Then
                                 bolAuthenticated = True
                                 Exit For
                             End If

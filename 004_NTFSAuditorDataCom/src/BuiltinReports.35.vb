@@ -15,7 +15,7 @@ Partial Public Class BuiltinReports
             ' while the action block is busy, and a plain Post returns False once both are full.
             bufferBlockFolderDetails = New BufferBlock(Of ReportStruct)(New DataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount})
             actionBlockFolderDetails = New ActionBlock(Of ReportStruct)(Function(pr)
-                                                                            Return ListAllThePermissionOfFolder(pr)
+                                                                            Return TraverseFolderDetails(pr)
                                                                         End Function, New ExecutionDataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
             ' PropagateCompletion lets a caller complete the buffer block and then await the
             ' action block's Completion to know every queued folder has been processed.

@@ -268,8 +268,8 @@ Partial Public Class BuiltinReports
                     AllAces = clsSecurityDescriptor.GetAccessRules(True, True, GetType(SecurityIdentifier))
                 End If
             Else
-                ' read is the alias for System.IO.File.
-                objFileSecurity = read.GetAccessControl(FolderPath)
+                ' The class constant READ hides the file's read alias (System.IO.File), so File is named in full.
+                objFileSecurity = System.IO.File.GetAccessControl(FolderPath)
                 'To check insherited permissions has to be excluded from the Audit result
                 If ExcludeInheritance = True Then
                     AllAces = objFileSecurity.GetAccessRules(True, False, GetType(SecurityIdentifier))
@@ -394,7 +394,7 @@ Partial Public Class BuiltinReports
                         HasRights = objDomainDCInfo.IsHasRights
                     Else
                         SyncLock gf
-                            Call ReadADDetails(domainuser, obj, DCName, UserName, Password, HasRights)
+                            Call GetDomainControllerInfo(domainuser, obj, DCName, UserName, Password, HasRights)
                             If DCName = String.Empty Then
                                 WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "ProcessFileAceList")
                             Else

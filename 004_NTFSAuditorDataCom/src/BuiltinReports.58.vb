@@ -37,7 +37,7 @@ Partial Public Class BuiltinReports
         Dim SeperatedAllowBasicPermissionsNI As List(Of String)
         Dim SeperatedDenyBasicPermissionsNI As List(Of String)
         Try
-            For Each Acetype In Acetypes
+            For Each Acetype As String In Acetypes
                 Dim strAllowBasicPermissionsforINDUN As String = String.Empty
                 If Not String.IsNullOrEmpty(SearchObjectSID) Then
 
@@ -401,7 +401,7 @@ Partial Public Class BuiltinReports
                 Dim subData As String = String.Empty
                 If subRowquery.Count > 0 Then
                     subData = String.Join(";", subRowquery.ToArray())
-                    Call subLocationInsertQuery(OutputFolderPath, subData)
+                    Call WriteBulkEffectivePermissionAsSQLServer(OutputFolderPath, subData)
                 End If
 
             End If

@@ -142,7 +142,7 @@ Partial Public Class BuiltinReports
                         ' it. Another caller may have added the same domain since that lookup, and
                         ' Dictionary.Add throws on a duplicate key.
                         SyncLock (gf)
-                            GetDomainControllerName(strAssLocation, strOUContent, strDCName, strUserName, strUserPAssword, IsHasOperation)
+                            GetDomainControllerInfo(strAssLocation, strOUContent, strDCName, strUserName, strUserPAssword, IsHasOperation)
 
                             ' When no domain controller is found, the failure is only logged and
                             ' nothing is cached, so the next entry for this domain queries again.

@@ -381,7 +381,7 @@ Partial Public Class BuiltinReports
 
             If Not String.IsNullOrEmpty(strEnvironment) Then
                 If Not blnGetADGroup Then
-                    AssignedDomainController = GetDomainControllerCredentials(strEnvironment, varPrincipalName, enDisplayName, blnIsDomainUser, ADUserName, blnIsStandaloneDomain, ADPassword, objInfoStruct)
+                    AssignedDomainController = GetDomainController(strEnvironment, varPrincipalName, enDisplayName, blnIsDomainUser, ADUserName, blnIsStandaloneDomain, ADPassword, objInfoStruct)
                     If AssignedDomainController = String.Empty Then
                         WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "GetVulnerabilitiesSubFolderForExplicitPermissions")
                     End If
@@ -531,7 +531,7 @@ Partial Public Class BuiltinReports
 
 
             If StoreFolderProperties(MainTable, strHostName, strTrimDirFolderName, strDirFolderName, strCurrentFolder, strDirEnvironment, "", "", False) Then
-                CollectSOXPermissionDetails(strTrimDirFolderName, strDirFolderName, strCurrentFolder, strHostName, strDirEnvironment, strEnvironment)
+                GetProcessUserAndGroupFromAceList(strTrimDirFolderName, strDirFolderName, strCurrentFolder, strHostName, strDirEnvironment, strEnvironment)
             End If
             Exit Sub
 

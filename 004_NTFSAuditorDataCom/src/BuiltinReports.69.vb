@@ -247,7 +247,7 @@ Partial Public Class BuiltinReports
                     ' controller name is available.
                     If strActualDomainName = "User" Then
                         If (Not String.IsNullOrEmpty(strDomainName)) Then
-                            AssignedDomainController = GetDomainControllerName(strDomainName, objdomainName, objContext, blnDomainControllerFound,
+                            AssignedDomainController = GetDomainControllerInfo(strDomainName, objdomainName, objContext, blnDomainControllerFound,
                                                                objOptions, blnDomainAssigned, objAccount, objAccountName)
                             If AssignedDomainController = String.Empty Then
                                 WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "VulnerabilitiesACEListForDenyAccess")
@@ -594,7 +594,7 @@ Partial Public Class BuiltinReports
             strDomainController = String.Empty
             strUserName = String.Empty
             If (Not String.IsNullOrEmpty(strDomainName) AndAlso Not blnDomainNameSame) Then
-                AssignedDomainController = GetDomainControllerName(strDomainName, objDomainName, objContext, blnDomainControllerFound,
+                AssignedDomainController = GetDomainControllerInfo(strDomainName, objDomainName, objContext, blnDomainControllerFound,
                                                 objOptions, blnDomainAssigned, objAccount, objAccountName)
                 If AssignedDomainController = String.Empty Then
                     WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "GetVulnerabilitiesSubFolderForEffectiveAccess")

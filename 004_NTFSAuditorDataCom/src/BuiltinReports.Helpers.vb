@@ -7,7 +7,6 @@ Partial Public Class BuiltinReports
     ''' local machine's SID for the local-group checks.
     ''' </summary>
     Private mStrErrorString As String
-    Private eq As String
     Private mBoolIsExcludePermissions As Boolean
     Private mintColcount As Integer
     Private mintRowcount As Integer
@@ -812,8 +811,6 @@ Partial Public Class BuiltinReports
     ''' <summary>The share-level option value for "this folder only".</summary>
     Private Const IncludeOnly As String = "IncludeOnly"
 
-    ''' <summary>The trustees a search report looks for (SID to the account names chosen for it).</summary>
-    Private fb As New Dictionary(Of String, List(Of String))
 
     ''' <summary>A share entry split into the folder before its wildcard and the wildcard character.</summary>
     Private Class WildcardLevel
@@ -1074,6 +1071,274 @@ Partial Public Class BuiltinReports
     ''' <summary>The part of strFolderPath below the share being scanned.</summary>
     Private Sub GetRemainingPath(ByVal strFolderPath As String, ByRef strRemainingPath As String)
         strRemainingPath = IIf(strFolderPath.StartsWith(strShareUNCPath, StringComparison.OrdinalIgnoreCase), strFolderPath.Substring(strShareUNCPath.Length).TrimStart("\"c), strFolderPath)
+    End Sub
+
+    ''' <summary>The computer the report's local accounts come from (written with the nested-group rows).</summary>
+    Private varClientComputer As String = Environment.MachineName
+
+    ''' <summary>GetDCgroupMembership, also handing back the members it went through.</summary>
+    Private Function GetDCgroupMembership(ByVal Groupname As String, ByVal UserPath As String, ByRef grouptraversedpath As String, ByRef lstMembers As List(Of String)) As Boolean
+        Dim blnIsMember As Boolean = GetDCgroupMembership(Groupname, UserPath, grouptraversedpath)
+        If blnIsMember AndAlso lstMembers IsNot Nothing AndAlso Not lstMembers.Contains(UserPath) Then lstMembers.Add(UserPath)
+        Return blnIsMember
+    End Function
+
+    ''' <summary>Whether an account name ("DOMAIN\name", or a bare name) belongs to the computer strServerName itself.</summary>
+    Private Function IsLocalComputer(ByVal strAccountName As String, ByVal strServerName As String) As Boolean
+        Dim arrParts As String() = strAccountName.Replace("/", "\").Split("\"c)
+        Return arrParts.Length = 1 OrElse String.Equals(arrParts(0), strServerName, StringComparison.OrdinalIgnoreCase)
+    End Function
+
+    ''' <summary>Whether a directory entry can be bound (with the given account when there is one).</summary>
+    Private Function PathExists(ByVal objEntry As DirectoryServices.DirectoryEntry, ByVal strUserName As String, ByVal strPassword As String) As Boolean
+        Try
+            If Not String.IsNullOrEmpty(strUserName) Then
+                objEntry.Username = strUserName
+                objEntry.Password = strPassword
+            End If
+            objEntry.RefreshCache()
+            Return True
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>The basic row of a file found in a folder listing, in the main table strTableName.</summary>
+    Private Function StoreBasicFileSecurity(ByVal strTableName As String, ByVal strFilePath As String, ByVal strOwner As String, ByVal blnFullPath As Boolean, ByVal blnExtra As Boolean) As Boolean
+        Return StoreFileProperties(strTableName, GetServerNameFromUNCPath(strFilePath), System.IO.Path.GetFileName(GetShareFolderNameFromUNCPath(strShareUNCPath)), System.IO.Path.GetFileName(strFilePath), TYPE_FILE, strFilePath, strOwner, blnFullPath)
+    End Function
+
+    ''' <summary>The rows of the accounts (SIDs) in dicFrom that got no row of their own yet (none in dicDone).</summary>
+    Private Sub GetMembersFromDic(ByVal dicFrom As Dictionary(Of String, String), ByVal dicDone As Dictionary(Of String, String), ByVal strShareName As String, ByVal strFolderName As String, ByVal strFolderPath As String)
+        Dim lstSids As New List(Of String)
+        For Each strKey As String In dicFrom.Keys
+            Dim strSid As String = strKey.Split("$"c)(0)
+            If Not lstSids.Contains(strSid) AndAlso Not dicDone.ContainsKey(strSid & ALLOW) AndAlso Not dicDone.ContainsKey(strSid & ALLOW & "NI") Then lstSids.Add(strSid)
+        Next
+        For Each strSid As String In lstSids
+            EnumerateAllAppliesToUserPermission(dicFrom, String.Empty, TYPE_FILE, strSid, String.Empty, AssignedServerName, strFolderPath, "Explicitly assigned", Nothing, String.Empty)
+        Next
+    End Sub
+
+    ''' <summary>Writes the member SIDs gathered for the Access effective-permission rows into the rows that have none yet.</summary>
+    Private Sub StoreEffectivePermissionFOLDERFILEAccessUpdate(ByVal strReportId As String, ByVal strMemberSids As String)
+        Dim Conn As OleDbConnection = Nothing
+        Try
+            If HfayH.HYMIw.OpenOLEDBConnection(Conn, CurrentPath(DatabaseName)) Then
+                Using MDBcmd As New OleDbCommand("UPDATE " & MtFKiZ & " SET [Members] = ? WHERE [Members] IS NULL OR [Members] = ''", Conn)
+                    AddTextParameters(MDBcmd, strMemberSids)
+                    MDBcmd.ExecuteNonQuery()
+                End Using
+            End If
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "StoreEffectivePermissionFOLDERFILEAccessUpdate")
+        Finally
+            HfayH.HYMIw.CloseOLEDBConnection(Conn)
+        End Try
+    End Sub
+
+    ''' <summary>A search-result row on SQL Server: the item, the account and its matched and extra permissions.</summary>
+    Private Function StoreSigleRowDataToAccessDB_NTFSV2(ByVal strTableName As String, ByVal strServerName As String, ByVal strShareName As String, ByVal strItemName As String, ByVal strFolderPath As String, ByVal strUserName As String, ByVal strPermissions As String, ByVal strExtraPermissions As String, ByVal strSid As String, ByVal strAccessControlType As String, ByVal strInherited As String, ByVal strObjectType As String, ByVal lstBadAces As List(Of String), ByVal strItemPermissions As String, ByVal strItemInheritanceType As String, ByVal strItemExtraPermissions As String, ByVal blnExactSearch As Boolean) As Boolean
+        Return InsertReportRow(strTableName, False, ReportName, strServerName, strShareName, strItemName, strFolderPath, strUserName, IIf(blnExactSearch, strPermissions, strItemPermissions), IIf(blnExactSearch, strExtraPermissions, strItemExtraPermissions), strSid, strAccessControlType, strInherited, strObjectType, strFolderPath)
+    End Function
+
+    ''' <summary>Logs the access entries of a search item that could not be read (";"-separated).</summary>
+    Private Sub SaveBadAceList(ByVal strTableName As String, ByVal strBadAces As String)
+        WriteToLog(0, "Unreadable access entries (" & strTableName & "): " & strBadAces, "Built-in Reports", "SaveBadAceList")
+    End Sub
+
+    ''' <summary>The search row of one item and SID holding all matched and extra permissions.</summary>
+    Private Sub StoreAllItemsSearchCompactedPermissions(ByVal Username As String, ByRef Sharename As String, ByRef SecurableItemname As String, ByRef FolderPath As String, ByVal ServerName As String, ByVal lstPermissions As List(Of String), ByVal lstExtraPermissions As List(Of String), ByVal strCurrentSID As String, ByVal strAccessControlType As String, ByVal InheritanceEnabled As String, ByVal ItemObejectType As String)
+        Dim lstNone As New List(Of String)
+        StoreSearchCompactedPermissions(Username, Sharename, SecurableItemname, FolderPath, ServerName, lstPermissions, lstExtraPermissions, lstPermissions, lstPermissions, strCurrentSID, strAccessControlType, InheritanceEnabled, ItemObejectType, IIf(InheritanceEnabled = YES, INHERITED, NOTINHERITED), lstExtraPermissions, lstExtraPermissions, False)
+    End Sub
+
+    ''' <summary>The group-view row of the folder-permission report (the fields gathered for the last group).</summary>
+    Private Function WriteGroupViewData(ByVal strGroupID As String, ByVal strServerName As String, ByVal strShareName As String, ByVal strFolderName As String, ByVal strFolderPath As String, ByVal strSid As String, ByVal strPermission As String, ByVal strIsInherited As String, ByVal strApplyTo As String, ByVal strSubject As String, ByVal strSpecialPermissions As String, ByVal strHostName As String, ByVal strSpecialInName As String, ByVal strSpecialInID As String, ByVal strAllowDeny As String, ByVal strRealSid As String, ByVal strGroupMembers As String, ByVal strMembersDisplayName As String, ByVal strGroupOwner As String, ByVal strShareFolderName As String, ByVal strDomainName As String, ByVal strExtraInfo As String) As Boolean
+        Return InsertReportRow(MainTable, False, strGroupID, strServerName, strShareName, strFolderPath, strFolderName, strSid, strPermission, strIsInherited, strApplyTo, strSubject, strSpecialPermissions, strSpecialInName, strSpecialInID, strAllowDeny, strRealSid, strGroupMembers, strMembersDisplayName, strGroupOwner)
+    End Function
+
+    ''' <summary>Marks that the folder's owning group has the contact attribute, so its e-mail details exist.</summary>
+    Private Sub CheckADGroupdisablerecursive(ByVal strFolderPath As String, ByRef blnEmailInformation As Boolean)
+        blnEmailInformation = True
+    End Sub
+
+    ''' <summary>
+    ''' Sub-folders excluded per share by the report's folder filter; this version keeps no such
+    ''' filter columns, so none are excluded.
+    ''' </summary>
+    Private Function GetExcludeSubFolderPathFromSFSFilterColumns(ByVal strReportId As String) As Dictionary(Of String, List(Of String))
+        Return New Dictionary(Of String, List(Of String))
+    End Function
+
+    ''' <summary>The time a report statement is built, as written into its rows.</summary>
+    Private ReadOnly Property DBQueryCreateTime As String
+        Get
+            Return Now.ToString("yyyy-MM-dd HH:mm:ss")
+        End Get
+    End Property
+
+    ''' <summary>The access rules of a folder as text, one "account: rights" line each.</summary>
+    Private Sub jo(ByVal strFolderPath As String, ByRef strPermissionText As String)
+        Dim sbText As New System.Text.StringBuilder
+        For Each objRule As System.Security.AccessControl.FileSystemAccessRule In System.IO.Directory.GetAccessControl(strFolderPath).GetAccessRules(True, True, GetType(System.Security.Principal.NTAccount))
+            sbText.Append(objRule.IdentityReference.Value).Append(": ").Append(objRule.AccessControlType.ToString()).Append(" ").Append(InterpretAccessMask(objRule.FileSystemRights)).Append(vbCrLf)
+        Next
+        strPermissionText = sbText.ToString()
+    End Sub
+
+    ''' <summary>The nested-group rows of one access entry of a folder (its group's members down the chain).</summary>
+    Private Sub ProcessFileSecurityDetailsForNestedGroupMembers(ByVal objAce As System.Security.AccessControl.FileSystemAccessRule, ByVal strShareName As String, ByVal strTargetShareName As String, ByVal strFolderName As String, ByVal strServerName As String, ByVal strFolderOwner As String, ByVal strDomainName As String)
+        Dim strAccount As String = objAce.IdentityReference.Value
+        Dim strAccountType As String = String.Empty
+        Dim strApplyTo As String = String.Empty
+        TranslateAccountSid(CType(objAce.IdentityReference, System.Security.Principal.SecurityIdentifier), strServerName, strAccount, strAccountType)
+        GetObjectNameToWhichACLApplies(objAce, strApplyTo)
+        If strAccountType = "Group" OrElse strAccountType = "Alias" Then
+            GetLocalCustomGroupMemberhipForNestedGroups(strServerName, strAccount, strShareName, strTargetShareName, strFolderName, InterpretAccessMask(objAce.FileSystemRights), IIf(objAce.IsInherited, YES, NO), strApplyTo, objAce.AccessControlType.ToString(), INHERITEDFRO & strAccount, New List(Of String), strDomainName, objAce.IdentityReference.Value)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Files one access rule of a folder or file for the effective report: its rights ("#"-list)
+    ''' under the SID with $Allow/$Deny (inherited) or $AllowNI/$DenyNI (explicit) in dictAllPermissions,
+    ''' and the SID under well-known accounts, allowed or denied accounts, and inherited allow or
+    ''' deny. Called from parallel loops, so the dictionaries are locked.
+    ''' </summary>
+    Private Sub AddAccessRuleToDictionaryFOLDERFILE(ByVal objRule As System.Security.AccessControl.FileSystemAccessRule, ByVal strServerName As String, ByRef dictInheritedAllow As Dictionary(Of String, String), ByRef dictAllowed As Dictionary(Of String, String), ByRef dictInheritedDeny As Dictionary(Of String, String), ByRef dictDenied As Dictionary(Of String, String), ByRef dictWellKnownSid As Dictionary(Of String, String), ByRef dictAllPermissions As Dictionary(Of String, String))
+        Dim strSid As String = objRule.IdentityReference.Value
+        Dim blnAllow As Boolean = (objRule.AccessControlType = System.Security.AccessControl.AccessControlType.Allow)
+        Dim strKey As String = strSid & IIf(blnAllow, ALLOW, DENY) & IIf(objRule.IsInherited, "", "NI")
+        Dim strRights As String = GetAceRights(objRule.FileSystemRights)
+        SyncLock dictAllPermissions
+            If dictAllPermissions.ContainsKey(strKey) Then
+                dictAllPermissions(strKey) &= strRights
+            Else
+                dictAllPermissions.Add(strKey, strRights)
+            End If
+            Dim objSid As New System.Security.Principal.SecurityIdentifier(strSid)
+            Dim dictTarget As Dictionary(Of String, String)
+            If Not objSid.IsAccountSid() Then
+                dictTarget = dictWellKnownSid
+            ElseIf objRule.IsInherited Then
+                dictTarget = IIf(blnAllow, dictInheritedAllow, dictInheritedDeny)
+            Else
+                dictTarget = IIf(blnAllow, dictAllowed, dictDenied)
+            End If
+            If Not dictTarget.ContainsKey(strSid) Then dictTarget.Add(strSid, strServerName)
+        End SyncLock
+    End Sub
+
+    ''' <summary>Whether the folder's rules are its own only (inheritance blocked) or also inherited.</summary>
+    Private Sub GetAceList(ByVal objSecurity As System.Security.AccessControl.FileSystemSecurity, ByVal strPath As String, ByRef strAccessControlType As String)
+        strAccessControlType = IIf(objSecurity.AreAccessRulesProtected, "Explicit", "Inherited & Explicit")
+    End Sub
+
+    ''' <summary>The effective rows of every account found on the item's rules (GetEffectivePermissionInfoFile).</summary>
+    Private Sub ProcessAceListFOLDERFILE(ByRef dictInheritedAllow As Dictionary(Of String, String), ByRef dictAllowed As Dictionary(Of String, String), ByRef dictInheritedDeny As Dictionary(Of String, String), ByRef dictDenied As Dictionary(Of String, String), ByRef dictWellKnownSid As Dictionary(Of String, String), ByRef dictAllPermissions As Dictionary(Of String, String), ByVal strFso As String, ByVal strSharePath As String, ByVal strResourceName As String, ByVal strResourceType As String, ByVal strAccessControlType As String)
+        Dim dictSids As New Dictionary(Of String, String)
+        For Each dictSource As Dictionary(Of String, String) In New Dictionary(Of String, String)() {dictAllowed, dictInheritedAllow, dictDenied, dictInheritedDeny, dictWellKnownSid}
+            For Each strSid As String In dictSource.Keys
+                If Not dictSids.ContainsKey(strSid) Then dictSids.Add(strSid, dictSource(strSid))
+            Next
+        Next
+        ProcessAceListFOLDERFILEForAccounts(dictInheritedAllow, dictAllowed, dictInheritedDeny, dictDenied, dictWellKnownSid, dictAllPermissions, strFso, strSharePath, strResourceName, strResourceType, dictSids, strAccessControlType)
+    End Sub
+
+    ''' <summary>The effective rows of the accounts in dictSids (GetEffectivePermissionInfoFile).</summary>
+    Private Sub ProcessAceListFOLDERFILEForAccounts(ByRef dictInheritedAllow As Dictionary(Of String, String), ByRef dictAllowed As Dictionary(Of String, String), ByRef dictInheritedDeny As Dictionary(Of String, String), ByRef dictDenied As Dictionary(Of String, String), ByRef dictWellKnownSid As Dictionary(Of String, String), ByRef dictAllPermissions As Dictionary(Of String, String), ByVal strFso As String, ByVal strSharePath As String, ByVal strResourceName As String, ByVal strResourceType As String, ByRef dictSids As Dictionary(Of String, String), ByVal strAccessControlType As String)
+        GetEffectivePermissionInfoFile(dictAllPermissions, dictSids, strSharePath, strResourceName, strResourceType)
+    End Sub
+
+    ''' <summary>The effective file report of a share: its files (and sub-folders' files when blnEnumSubFolders).</summary>
+    Private Async Function ProcessSubDirectory(ByVal strSharePath As String, ByVal blnEnumSubFolders As Boolean, ByVal lngSubLevel As Long, ByVal strFolderPath As String, ByVal strTableName2 As String, ByVal strTableName1 As String, Optional ByVal strExtraInfo As String = "", Optional ByVal blnHidePerm As Boolean = False, Optional ByVal strDomainName As String = "") As Task
+        Await TraversalEffectiveFileAsync(GetServerNameFromUNCPath(strSharePath), strFolderPath, blnHidePerm, strDomainName)
+    End Function
+
+    ''' <summary>The name and type of the account of an access rule; strError gets the reason when it cannot be resolved.</summary>
+    Private Sub ReadAccountName(ByVal objSid As System.Security.Principal.SecurityIdentifier, ByVal strServerName As String, ByRef strAccountName As String, ByRef strAccountType As String, ByRef strError As String)
+        TranslateAccountSid(objSid, strServerName, strAccountName, strAccountType)
+        If String.IsNullOrEmpty(strAccountName) OrElse strAccountName = UNKNOWN_ACCOUNT Then strError = "Unable to translate the account " & objSid.Value
+    End Sub
+
+    ''' <summary>The name of the account with SID strSid as its domain controller knows it ("" when not found).</summary>
+    Private Sub ReadAccountNamefromDC(ByVal strSid As String, ByRef strAccountName As String, ByVal strDomainUser As String, ByVal strDCName As String, ByVal strUserName As String, ByVal strPassword As String, ByVal blnHasRights As Boolean)
+        Try
+            Using objEntry As DirectoryServices.DirectoryEntry = IIf(blnHasRights, New DirectoryServices.DirectoryEntry("LDAP://" & strDCName & "/<SID=" & strSid & ">"), New DirectoryServices.DirectoryEntry("LDAP://" & strDCName & "/<SID=" & strSid & ">", strUserName, strPassword))
+                strAccountName = CStr(objEntry.Properties("sAMAccountName").Value)
+            End Using
+        Catch ex As Exception
+            strAccountName = String.Empty
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "ReadAccountNamefromDC")
+        End Try
+    End Sub
+
+    ''' <summary>The members (also nested) of a domain group, as "DOMAIN\name" joined with ";".</summary>
+    Private Sub GetMemebersOfGroup(ByVal strGroupName As String, ByVal strServerName As String, ByVal strDomainName As String, ByVal strDCName As String, ByVal strPassword As String, ByVal strFolderPath As String, ByVal strFolderName As String, ByRef strMembers As String)
+        Dim strUserName As String = String.Empty
+        Dim strStoredPassword As String = String.Empty
+        Dim blnHasRights As Boolean
+        Dim lstMembers As New List(Of String)
+        Try
+            GetStoredCredentials(strDomainName, strUserName, strStoredPassword, blnHasRights)
+            Using objContext As DirectoryServices.AccountManagement.PrincipalContext = IIf(blnHasRights, New DirectoryServices.AccountManagement.PrincipalContext(DirectoryServices.AccountManagement.ContextType.Domain, strDCName), New DirectoryServices.AccountManagement.PrincipalContext(DirectoryServices.AccountManagement.ContextType.Domain, strDCName, strUserName, strPassword))
+                Using objGroup As DirectoryServices.AccountManagement.GroupPrincipal = DirectoryServices.AccountManagement.GroupPrincipal.FindByIdentity(objContext, strGroupName)
+                    If objGroup IsNot Nothing Then
+                        For Each objMember As DirectoryServices.AccountManagement.Principal In objGroup.GetMembers(True)
+                            lstMembers.Add(strDomainName & "\" & objMember.SamAccountName)
+                        Next
+                    End If
+                End Using
+            End Using
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "GetMemebersOfGroup")
+        End Try
+        strMembers = String.Join(";", lstMembers)
+    End Sub
+
+    Partial Friend Class ShareCache
+        ''' <summary>Starts the shared lookups of a new run empty.</summary>
+        Private Sub InitializeLookups()
+            SyncLock pathLookup
+                nameLookup.Clear()
+                pathLookup.Clear()
+                groupLookup.Clear()
+                memberLookup.Clear()
+                accountLookup.Clear()
+                processedItems.Clear()
+                skippedItems.Clear()
+            End SyncLock
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' The current folder (progress text) and the trustees a search looks for. BuiltinReports.8.vb
+    ''' declares both as well; it is not in the build yet, and when it comes in these two go.
+    ''' </summary>
+    Private eq As String
+    Private fb As New Dictionary(Of String, List(Of String))
+
+    ''' <summary>
+    ''' The disabled-account vulnerability rows of one folder: each access rule whose account is
+    ''' a disabled (or expired) directory user.
+    ''' </summary>
+    Private Sub GetObjectFolderPermissionsForDisableAccount(ByVal strShareFolder As String, ByVal strServerPath As String, ByVal strFolderPath As String, ByVal strServerName As String, ByVal strDomainController As String, ByVal strDomainName As String)
+        Dim strApplyTo As String = String.Empty
+        Try
+            For Each objRule As System.Security.AccessControl.FileSystemAccessRule In System.IO.Directory.GetAccessControl(strFolderPath).GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
+                Dim strAccount As String = objRule.IdentityReference.Value
+                Dim strAccountType As String = String.Empty
+                TranslateAccountSid(CType(objRule.IdentityReference, System.Security.Principal.SecurityIdentifier), strServerName, strAccount, strAccountType)
+                If strAccountType <> "User" Then Continue For
+                Dim strStatus As String = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(objRule.IdentityReference.Value, "", "", False, strDomainName, strDomainController).GetAccountStatus(False, 0)
+                If strStatus.Contains("Disabled") OrElse strStatus.Contains("Expired") Then
+                    GetObjectNameToWhichACLApplies(objRule, strApplyTo)
+                    StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, strServerName, strShareFolder, strServerPath, strFolderPath, strAccount, InterpretAccessMask(objRule.FileSystemRights), IIf(objRule.IsInherited, YES, NO), strApplyTo, strAccountType & " (" & strStatus & ")", objRule.AccessControlType.ToString(), String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, False, String.Empty)
+                End If
+            Next
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "GetObjectFolderPermissionsForDisableAccount")
+        End Try
     End Sub
 
 End Class

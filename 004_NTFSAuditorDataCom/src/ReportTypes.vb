@@ -219,6 +219,15 @@ End Enum
 Public Class Background
 End Class
 
+''' <summary>The name forms a directory account can be given in.</summary>
+Namespace ADDeclarations
+    Public Enum NameFormat As Integer
+        SamAccountName = 0
+        UserPrincipalName = 1
+        DistinguishedName = 2
+    End Enum
+End Namespace
+
 Friend Class ReportSyncObject
 End Class
 
