@@ -62,4 +62,50 @@ Public Class AuditorTests
         Assert.Equal(New String() {"Permissions"}, objReports.GetReportCategoryNamesForID(2))
     End Sub
 
+    <Fact>
+    Public Sub RightsMaskMapsToItsBasicPermissionName()
+        Dim objReports As New NTFSAuditorDataCom.BuiltinReports()
+        Dim blnSpecial As Boolean
+        Dim strSpecial As String = String.Empty
+        Dim enRights As System.Security.AccessControl.FileSystemRights = NTFSAuditorDataCom.BuiltinReports.MapGenericRightsToFileSystemRights(CType(&H80000000, System.Security.AccessControl.FileSystemRights))
+
+        Assert.Equal(System.Security.AccessControl.FileSystemRights.Read Or System.Security.AccessControl.FileSystemRights.Synchronize, enRights)
+        Assert.Equal("Read", objReports.GetBasicCategory("List Folder / Read Data#Read Attributes#Read Extended Attributes#Read Permissions#", blnSpecial, strSpecial))
+        Assert.False(blnSpecial)
+        Assert.Equal("", objReports.GetBasicCategory("Read Attributes#Delete#", blnSpecial, strSpecial))
+        Assert.True(blnSpecial)
+        Assert.Equal("Read Attributes#Delete#", strSpecial)
+    End Sub
+
+    <Fact>
+    Public Sub InheritableRuleAppliesToFolderSubfoldersAndFiles()
+        Dim objReports As New NTFSAuditorDataCom.BuiltinReports()
+        Dim strAppliesTo As String = String.Empty
+        Dim objRule As New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier("S-1-1-0"), System.Security.AccessControl.FileSystemRights.Modify, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow)
+
+        objReports.GetObjectNameToWhichACLApplies(objRule, strAppliesTo)
+
+        Assert.Equal("This folder, subfolders and files", strAppliesTo)
+    End Sub
+
+    <Fact>
+    Public Sub GuestAccountsTakeNothingFromAuthenticatedUsers()
+        Dim objReports As New NTFSAuditorDataCom.BuiltinReports()
+
+        Assert.True(objReports.IsGuestAccount("S-1-5-21-100-200-300-501"))
+        Assert.False(objReports.IsGuestAccount("S-1-5-21-100-200-300-1105"))
+    End Sub
+
+    <Fact>
+    Public Sub ExactSearchMatchesSelectedRightsAndListsTheExtraOnes()
+        Dim objReports As New NTFSAuditorDataCom.BuiltinReports()
+        Dim blnExtra As Boolean
+        Dim lstExtra As New List(Of String)
+
+        Assert.True(objReports.IsListMatchesExactly(New List(Of String) From {"Read", "Write", "Delete"}, New List(Of String) From {"Read", "Write"}, blnExtra, lstExtra))
+        Assert.True(blnExtra)
+        Assert.Equal(New List(Of String) From {"Delete"}, lstExtra)
+        Assert.False(objReports.IsListMatchesExactly(New List(Of String) From {"Read"}, New List(Of String) From {"Read", "Write"}, blnExtra, New List(Of String)))
+    End Sub
+
 End Class

@@ -484,7 +484,7 @@ Partial Public Class BuiltinReports
         Dim arrRights As System.Security.AccessControl.FileSystemRights() = {System.Security.AccessControl.FileSystemRights.ExecuteFile, System.Security.AccessControl.FileSystemRights.ReadData, System.Security.AccessControl.FileSystemRights.ReadAttributes, System.Security.AccessControl.FileSystemRights.ReadExtendedAttributes, System.Security.AccessControl.FileSystemRights.WriteData, System.Security.AccessControl.FileSystemRights.AppendData, System.Security.AccessControl.FileSystemRights.WriteAttributes, System.Security.AccessControl.FileSystemRights.WriteExtendedAttributes, System.Security.AccessControl.FileSystemRights.DeleteSubdirectoriesAndFiles, System.Security.AccessControl.FileSystemRights.Delete, System.Security.AccessControl.FileSystemRights.ReadPermissions, System.Security.AccessControl.FileSystemRights.ChangePermissions, System.Security.AccessControl.FileSystemRights.TakeOwnership}
         Dim arrNames As String() = {"Traverse Folder / Execute File", "List Folder / Read Data", "Read Attributes", "Read Extended Attributes", "Create Files / Write Data", "Create Folders / Append Data", "Write Attributes", "Write Extended Attributes", "Delete Subfolders and Files", "Delete", "Read Permissions", "Change Permissions", "Take Ownership"}
         Dim sbRights As New System.Text.StringBuilder
-        AccessMask = MapGenericRightsToFileSystemRights(AccessMask)
+        AccessMask = AccessMask Or MapGenericRightsToFileSystemRights(AccessMask)
         For index As Integer = 0 To arrRights.Length - 1
             If (AccessMask And arrRights(index)) = arrRights(index) Then sbRights.Append(arrNames(index)).Append(PERM_SEPERATOR)
         Next
