@@ -1341,4 +1341,70 @@ Partial Public Class BuiltinReports
         End Try
     End Sub
 
+    ''' <summary>The effective file permissions report of the shares (GetShareFilePermissionsAsync).</summary>
+    Public Function GetShareFilePermissions(ByVal varShareFoldersList As Object(), ByVal varEnumShareFolderslevel As Object(), ByVal varSubFolderlevelList As Object(), ByVal strTableName1 As String, ByVal strTableName2 As String, ByVal blnHideIdenticalPermissons As Boolean, ByVal varShareDomainList As Object()) As Task
+        Return GetShareFilePermissionsAsync(varShareFoldersList, varEnumShareFolderslevel, varSubFolderlevelList, strTableName1, strTableName2, blnHideIdenticalPermissons, varShareDomainList)
+    End Function
+
+    ''' <summary>
+    ''' Runs a per-share collector over each share of the report (tables strTableName1/2 as main
+    ''' and permission table), with its sub-folders down to its level when its level flag is set.
+    ''' </summary>
+    Private Sub ForEachReportShare(ByVal varShareFoldersList As Object(), ByVal varEnumShareFolderslevel As Object(), ByVal varSubFolderlevelList As Object(), ByVal strTableName1 As String, ByVal strTableName2 As String, ByVal varShareDomainList As Object(), ByVal objCollect As Action(Of String, String, Boolean, String))
+        MainTable = strTableName1
+        MtFKiZ = strTableName2
+        For intIndex As Integer = 0 To varShareFoldersList.Length - 1
+            If mblnReportProcessingCancelled Then Exit For
+            strShareUNCPath = CStr(varShareFoldersList(intIndex))
+            Dim blnSubFolders As Boolean = varEnumShareFolderslevel IsNot Nothing AndAlso intIndex < varEnumShareFolderslevel.Length AndAlso CBool(varEnumShareFolderslevel(intIndex))
+            If varSubFolderlevelList IsNot Nothing AndAlso intIndex < varSubFolderlevelList.Length Then Subfolderlevel = CInt(Val(varSubFolderlevelList(intIndex)))
+            Dim strDomainName As String = IIf(varShareDomainList IsNot Nothing AndAlso intIndex < varShareDomainList.Length, CStr(varShareDomainList(intIndex)), String.Empty)
+            objCollect(strShareUNCPath, GetServerNameFromUNCPath(strShareUNCPath), blnSubFolders, strDomainName)
+        Next
+    End Sub
+
+    ''' <summary>The file permissions report of the shares: every file's permission rows (ProcessDirectoryWithFile).</summary>
+    Public Function GetSharePermisisonsForFiles(ByVal varShareFoldersList As Object(), ByVal varEnumShareFolderslevel As Object(), ByVal varSubFolderlevelList As Object(), ByVal strTableName1 As String, ByVal strTableName2 As String, ByVal blnHideIdenticalPermissons As Boolean, ByVal varShareDomainList As Object(), Optional ByVal varEnumIncludeUptoList As Object() = Nothing, Optional ByVal varEnumIncludeOnlyonList As Object() = Nothing, Optional ByVal varEnumIncludeAfterList As Object() = Nothing, Optional ByVal varEnumIncludeLeafList As Object() = Nothing) As Task
+        Return Task.Run(Sub()
+                            IsSearchReport = False
+                            ForEachReportShare(varShareFoldersList, varEnumShareFolderslevel, varSubFolderlevelList, strTableName1, strTableName2, varShareDomainList, Sub(strShare, strServer, blnSub, strDomain) ProcessDirectoryWithFile(strShare, strServer, blnHideIdenticalPermissons, blnSub, strDomain))
+                        End Sub)
+    End Function
+
+    ''' <summary>The audit search over the shares' files (ProcessDirectoryWithFile as a search report).</summary>
+    Public Function SearchShareFileAuditPermissions(ByVal varShareFoldersList As Object(), ByVal varEnumShareFolderslevel As Object(), ByVal varSubFolderlevelList As Object(), ByVal strTableName1 As String, ByVal strTableName2 As String, ByVal blnHideIdenticalPermissons As Boolean, ByVal varShareDomainList As Object()) As Task
+        Return Task.Run(Sub()
+                            IsSearchReport = True
+                            ForEachReportShare(varShareFoldersList, varEnumShareFolderslevel, varSubFolderlevelList, strTableName1, strTableName2, varShareDomainList, Sub(strShare, strServer, blnSub, strDomain) ProcessDirectoryWithFile(strShare, strServer, blnHideIdenticalPermissons, blnSub, strDomain))
+                        End Sub)
+    End Function
+
+    ''' <summary>The audit search over the shares' folders: each folder's audit entries (GetFileListedAuditPermission).</summary>
+    Public Function SearchSharedFolderAuditPermissions(ByVal varShareFoldersList As Object(), ByVal varEnumShareFolderslevel As Object(), ByVal varSubFolderlevelList As Object(), ByVal strTableName1 As String, ByVal strTableName2 As String, ByVal blnHideIdenticalPermissons As Boolean, ByVal varShareDomainList As Object(), Optional ByVal varEnumIncludeUptoList As Object() = Nothing, Optional ByVal varEnumIncludeOnlyonList As Object() = Nothing, Optional ByVal varEnumIncludeAfterList As Object() = Nothing, Optional ByVal varEnumIncludeLeafList As Object() = Nothing) As Task
+        Return Task.Run(Sub()
+                            ForEachReportShare(varShareFoldersList, varEnumShareFolderslevel, varSubFolderlevelList, strTableName1, strTableName2, varShareDomainList,
+                                               Sub(strShare, strServer, blnSub, strDomain)
+                                                   Dim lstFolders As New List(Of String)
+                                                   TraverseSubFolders(strShare, IIf(blnSub, Subfolderlevel, 0), lstFolders)
+                                                   For Each strFolder As String In lstFolders
+                                                       GetFileListedAuditPermission(strServer, strFolder, blnHideIdenticalPermissons)
+                                                   Next
+                                               End Sub)
+                        End Sub)
+    End Function
+
+    ''' <summary>The nested-group folder permissions report of the shares (GetFolderObjectPermissionsForNestedGroupMembers per folder).</summary>
+    Public Function GetSharesPermissionsForFoldersForNestedGroupMembers(ByVal varShareFoldersList As Object(), ByVal varEnumShareFolderslevel As Object(), ByVal varSubFolderlevelList As Object(), ByVal strTableName1 As String, ByVal strTableName2 As String, ByVal blnHideIdenticalPermissons As Boolean, ByVal varShareDomainList As Object(), Optional ByVal varEnumIncludeUptoList As Object() = Nothing, Optional ByVal varEnumIncludeOnlyonList As Object() = Nothing, Optional ByVal varEnumIncludeAfterList As Object() = Nothing, Optional ByVal varEnumIncludeLeafList As Object() = Nothing) As Task
+        Return Task.Run(Sub()
+                            ForEachReportShare(varShareFoldersList, varEnumShareFolderslevel, varSubFolderlevelList, strTableName1, strTableName2, varShareDomainList,
+                                               Sub(strShare, strServer, blnSub, strDomain)
+                                                   Dim lstFolders As New List(Of String)
+                                                   TraverseSubFolders(strShare, IIf(blnSub, Subfolderlevel, 0), lstFolders)
+                                                   For Each strFolder As String In lstFolders
+                                                       GetFolderObjectPermissionsForNestedGroupMembers(strServer, strFolder, blnHideIdenticalPermissons, strDomain)
+                                                   Next
+                                               End Sub)
+                        End Sub)
+    End Function
+
 End Class
