@@ -440,7 +440,7 @@ Partial Public Class BuiltinReports
 
 
                 ' ACEs are expanded only when the main-table row was added.
-                If AddObjectToMainTable(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False) = True Then
+                If StoreFileProperties(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False) = True Then
                     If strType = TYPE_FILE Then
                         SeperateUserAndGroupsFromAceListUsingDictionaryFILE(strFinalPath, strOwner, i_strFileName, i_strPermTrustee, i_strSkipadvancepermission)
                     Else
@@ -459,8 +459,8 @@ Partial Public Class BuiltinReports
                         If String.Equals(ReportId, "Report225", StringComparison.InvariantCultureIgnoreCase) Then
                             If iMWy = True Then
 
-                                AddObjectToMainTable(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
-                                InsertPermissionRecord(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
+                                StoreFileProperties(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
+                                StoreFolderSecurity(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
                             Else
 
                                 ' iMWy is read again after GetSelectedAccountsFromDB; on this
@@ -469,20 +469,20 @@ Partial Public Class BuiltinReports
 
                                 If iMWy = True Then
 
-                                    AddObjectToMainTable(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
-                                    InsertPermissionRecord(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
+                                    StoreFileProperties(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
+                                    StoreFolderSecurity(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
                                 End If
                             End If
                         Else
 
-                            AddObjectToMainTable(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
-                            InsertPermissionRecord(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
+                            StoreFileProperties(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
+                            StoreFolderSecurity(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
 
                         End If
                     Else
 
-                        AddObjectToMainTable(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
-                        InsertPermissionRecord(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
+                        StoreFileProperties(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
+                        StoreFolderSecurity(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
 
                     End If
                 End If
@@ -507,198 +507,6 @@ Partial Public Class BuiltinReports
             strExcSP = Nothing
             strExcSPAccount = Nothing
 
-        End Try
-    End Sub
-
-    ''' <summary>
-    ''' Expands one file's ACL across threads and passes the collected accounts on; for
-    ''' Report225, accounts from fb are added first.
-    ''' </summary>
-    Private Sub SeperateUserAndGroupsFromAceListUsingDictionaryFILE(ByRef i_strShareFolderName As String, ByRef i_strObjectName As String, ByRef i_strFilecatType As String, i_strPermTrustee As String, i_strSkipadvancepermission As String)
-        Dim objReports As New ThreadSafeObjectFILE
-        objReports.objParent = Me
-        Dim fs As FileSecurity = Nothing
-        objReports.AceList = Nothing
-        objReports.strServerName = String.Empty
-        objReports.translatedUsersWithAccountType = New Dictionary(Of String, String)
-        objReports.translatedUsersWithoutAccountType = New Dictionary(Of String, String)
-
-        objReports.translatedGroupWithAccountType = New Dictionary(Of String, String)
-        objReports.translatedGroupWithoutAccountType = New Dictionary(Of String, String)
-
-        objReports.translatedWellKnownSidsWithAccountType = New Dictionary(Of String, String)
-        objReports.translatedWellKnownSidsWithoutAccountType = New Dictionary(Of String, String)
-        Try
-            Dim strDomain As String = ""
-            objReports.strServerName = GetServerNameFromUNCPath(i_strFilecatType)
-            AssignedServerName = objReports.strServerName
-
-
-            eq = i_strFilecatType
-
-            fs = File.GetAccessControl(i_strFilecatType)
-
-
-            If ExcludeInheritance = True Then
-                ' With ExcludeInheritance only explicit ACEs are read; otherwise inherited
-                ' ones are included. Rules come back as SecurityIdentifier, so reading the ACL
-                ' triggers no name lookup.
-                objReports.AceList = fs.GetAccessRules(True, False, GetType(SecurityIdentifier))
-            Else
-                objReports.AceList = fs.GetAccessRules(True, True, GetType(SecurityIdentifier))
-            End If
-            GetAclSaclAccounts(fs, objReports.strServerName, strDomain)
-            Dim options As ParallelOptions = New ParallelOptions()
-            ' Limits the worker count to the number of logical processors.
-            options.MaxDegreeOfParallelism = System.Environment.ProcessorCount
-            ' The body runs once per rule index, from 0 to Count - 1, on up to ProcessorCount
-            ' threads. The dictionaries of objReports are read only after the loop returns.
-            ' With no rules the body never runs and the loop still counts as completed.
-            Dim results As ParallelLoopResult = Parallel.[For](0, objReports.AceList.Count, options, AddressOf objReports.ParallelLoopBodyFILE)
-            ' IsCompleted is False only when the body ended the loop early; an exception in
-            ' the body reaches the Catch below as an AggregateException.
-            If results.IsCompleted Then
-                If ReportId <> "Report225" Then
-                    SeperateUserAndGroupLists(objReports.translatedUsersWithoutAccountType, objReports.translatedUsersWithAccountType, objReports.translatedGroupWithoutAccountType, objReports.translatedGroupWithAccountType, objReports.translatedWellKnownSidsWithoutAccountType, objReports.translatedWellKnownSidsWithAccountType, i_strShareFolderName, i_strObjectName, i_strFilecatType, i_strSkipadvancepermission, strDomain)
-
-
-                Else
-                    Dim uname As String
-                    Dim AccType As String
-                    Dim AccSid As String
-                    Dim ACLCombinedEntries As List(Of String)
-                    Dim sid1 As SecurityIdentifier
-                    Dim adInfo As String
-                    Dim buitlinUserSid As String
-                    Dim WellKnownAccountsDetails As New Dictionary(Of String, String)
-
-                    For Each kvp As String In fb.Keys
-                        AccSid = String.Empty
-                        uname = String.Empty
-                        AccType = String.Empty
-                        adInfo = String.Empty
-                        ACLCombinedEntries = New List(Of String)
-                        buitlinUserSid = String.Empty
-                        buitlinUserSid = kvp
-
-                        ' Every key comes from fb.Keys, so TryGetValue always finds it and
-                        ' replaces the list created above.
-                        fb.TryGetValue(kvp, ACLCombinedEntries)
-
-                        If IsInteractive <> "Y" Then
-
-                            ' With an empty list no SID lookup is tried, and the account is
-                            ' logged as untranslated.
-                            If ACLCombinedEntries.Count > 0 Then
-
-                                If Not String.IsNullOrEmpty(ACLCombinedEntries.Item(0).ToString()) Then
-                                    ' The first list entry is used in the place of
-                                    ' i_strPermTrustee; i_strPermTrustee is the fallback when
-                                    ' that yields no SID.
-                                    AccSid = GetAccountSid(kvp, ACLCombinedEntries.Item(0).ToString())
-                                End If
-
-                                If String.IsNullOrEmpty(AccSid) Then
-                                    AccSid = GetAccountSid(kvp, i_strPermTrustee)
-                                End If
-
-                            End If
-
-
-                        Else
-                            If ACLCombinedEntries.Count > 0 Then
-
-                                If Not String.IsNullOrEmpty(ACLCombinedEntries.Item(0).ToString()) Then
-                                    AccSid = GetAccountSid(kvp, ACLCombinedEntries.Item(0).ToString())
-                                End If
-
-                                If String.IsNullOrEmpty(AccSid) Then
-                                    AccSid = GetAccountSid(kvp, i_strPermTrustee)
-                                End If
-
-                            End If
-
-                        End If
-
-                        If Not String.IsNullOrEmpty(AccSid) Then
-                            sid1 = New SecurityIdentifier(AccSid)
-                            TranslateAccountSid(sid1, i_strPermTrustee, uname, AccType, "")
-
-                            If String.Equals(uname, UNKNOWN_ACCOUNT, StringComparison.InvariantCultureIgnoreCase) Then
-                                WriteToLog(Err.Number, "Unable to translate the account" & Space(1) & buitlinUserSid & Space(1) & "on" & Space(1) & i_strPermTrustee, "Built-in Reports", "SeperateUserAndGroupsFromAceListUsingDictionaryFile")
-                            End If
-                        Else
-
-                            WriteToLog(Err.Number, "Unable to translate the account" & Space(1) & buitlinUserSid & Space(1) & "on" & Space(1) & i_strPermTrustee, "Built-in Reports", "SeperateUserAndGroupsFromAceListUsingDictionaryFile")
-
-                        End If
-
-
-                        ' An entry is added only when the translated name equals the fb key,
-                        ' ignoring case.
-                        If String.Compare(buitlinUserSid, uname, True) = 0 Then
-
-
-                            ' Any other AccType, including an empty one, adds nothing.
-                            Select Case AccType
-                                Case "User"
-                                    If Not WellKnownAccountsDetails.ContainsKey(AccSid) Then
-                                        WellKnownAccountsDetails.Add(AccSid, AccSid)
-                                    End If
-
-                                    ' The WithoutAccountType and WithAccountType dictionaries
-                                    ' are filled in pairs under one guard, so they must stay
-                                    ' in step; a key already present in the second would make
-                                    ' its Add throw and end the whole loop through the Catch.
-                                    If Not objReports.translatedUsersWithoutAccountType.ContainsKey(AccSid) Then
-
-                                        objReports.translatedUsersWithoutAccountType.Add(AccSid, "NEXP")
-                                        objReports.translatedUsersWithAccountType.Add(AccSid & "$AllowNI", "")
-                                    End If
-                                Case "Group", "Alias"
-                                    If Not WellKnownAccountsDetails.ContainsKey(AccSid) Then
-
-                                        WellKnownAccountsDetails.Add(AccSid, AccSid)
-
-                                    End If
-
-
-                                    If Not objReports.translatedGroupWithoutAccountType.ContainsKey(AccSid) Then
-
-                                        objReports.translatedGroupWithoutAccountType.Add(AccSid, "NEXP")
-                                        objReports.translatedGroupWithAccountType.Add(AccSid & "$AllowNI", "")
-
-                                    End If
-
-                                Case "Well Known Sid"
-                                    If Not WellKnownAccountsDetails.ContainsKey(AccSid) Then
-
-                                        WellKnownAccountsDetails.Add(AccSid, AccSid)
-
-
-                                    End If
-                                    If Not objReports.translatedWellKnownSidsWithoutAccountType.ContainsKey(AccSid) Then
-
-                                        objReports.translatedWellKnownSidsWithoutAccountType.Add(AccSid, "NEXP")
-                                        objReports.translatedWellKnownSidsWithAccountType.Add(AccSid & "$AllowNI", "")
-
-                                    End If
-
-                            End Select
-                        End If
-
-                    Next
-                    SeperateUserAndGroupListsDuringDBRecordInsert(objReports.translatedUsersWithoutAccountType, objReports.translatedUsersWithAccountType, objReports.translatedGroupWithoutAccountType, objReports.translatedGroupWithAccountType, objReports.translatedWellKnownSidsWithoutAccountType, objReports.translatedWellKnownSidsWithAccountType, i_strShareFolderName, i_strObjectName, i_strFilecatType, i_strSkipadvancepermission, WellKnownAccountsDetails, strDomain)
-
-
-                End If
-            Else
-                WriteToLog(Err.Number, "Parallel Loop not completed for " & i_strFilecatType, "Built-in Reports", "SeperateUserAndGroupsFromAceListUsingDictionaryFILE")
-            End If
-
-        Catch ex As Exception
-
-            WriteToLog(Err.Number, Err.Description, "Built-in Reports", "SeperateUserAndGroupsFromAceListUsingDictionary_FILE")
         End Try
     End Sub
 

@@ -70,20 +70,20 @@ Partial Public Class BuiltinReports
                 dictAceList.TryGetValue(item + "$AllowNI", NIAllow)
                 dictAceList.TryGetValue(item + "$DenyNI", NIDeny)
 
-                strAllow = ReplaceLastComma(strAllow)
-                strDeny = ReplaceLastComma(strDeny)
-                NIAllow = ReplaceLastComma(NIAllow)
-                NIDeny = ReplaceLastComma(NIDeny)
+                strAllow = RemoveDuplicatePermissions(strAllow)
+                strDeny = RemoveDuplicatePermissions(strDeny)
+                NIAllow = RemoveDuplicatePermissions(NIAllow)
+                NIDeny = RemoveDuplicatePermissions(NIDeny)
 
                 ' The order matters: inherited allow is first resolved against inherited deny,
                 ' that result is appended to the non-inherited allow, and only then is the
                 ' non-inherited deny applied. A deny set directly on the object is therefore
                 ' checked against everything granted, including rights that came through
                 ' inheritance.
-                EffectivePermission(strAllow, strDeny, MyMapPermission)
+                ComputeEffectivePermissions(strAllow, strDeny, MyMapPermission)
                 NIAllow = NIAllow & MyMapPermission
-                EffectivePermission(NIAllow, NIDeny, CompareString)
-                CompareString = ReplaceLastComma(CompareString)
+                ComputeEffectivePermissions(NIAllow, NIDeny, CompareString)
+                CompareString = RemoveDuplicatePermissions(CompareString)
 
                 ' Only the result of the second EffectivePermission pass is kept as the final
                 ' permission string.
@@ -91,7 +91,7 @@ Partial Public Class BuiltinReports
                 MyMapPermission &= CompareString
 
 
-                MyMapPermission = ReplaceLastComma(MyMapPermission)
+                MyMapPermission = RemoveDuplicatePermissions(MyMapPermission)
 
                 ' The dictionary key must be a valid SID string. A malformed key throws here, and
                 ' the Catch below then ends processing of every key still left in the loop.
@@ -100,7 +100,7 @@ Partial Public Class BuiltinReports
 
                 accountAssignedGroup = String.Empty
                 Dim sb As New StringBuilder()
-                GetAccountName(accountSid, AssignedServerName, accountAssignedGroup, accountType, "")
+                TranslateAccountSid(accountSid, AssignedServerName, accountAssignedGroup, accountType, "")
                 effectivePermissionsSubGroup.Clear()
                 strMembers = String.Empty
                 strUserName = String.Empty
@@ -166,12 +166,12 @@ Partial Public Class BuiltinReports
                                 ' position. When the columns are created above, those are Members,
                                 ' MemberType and SubGroupMembers, so the order of the column Add
                                 ' calls must not change.
-                                CheckMemberInformation(checkInMember(jj).Item(2), checkInMember(jj).Item(3), checkInMember(jj).Item(4))
+                                WriteGroupMembersToList(checkInMember(jj).Item(2), checkInMember(jj).Item(3), checkInMember(jj).Item(4))
                             Next
                         Else
                             parentFolder = accountAssignedGroup
                             effectivePermissionsSubGroup.Clear()
-                            GetMemberInformation(mGlob.ObjectType.Account, accountAssignedGroup, AssignedServerName)
+                            GetMemberInformation(mGlob.ObjectType.Group, accountAssignedGroup, AssignedServerName)
                         End If
                     End If
                 End If
@@ -179,7 +179,7 @@ Partial Public Class BuiltinReports
                 ' Each non-empty '#'-separated entry becomes one line followed by a trailing
                 ' space. For example, Read#Write# gives "Read " and "Write " on two lines.
                 Dim permission() As String = Split(MyMapPermission, "#")
-                If Not arrayIsNullOrEmpty(permission) Then
+                If Not IsArrayEmpty(permission) Then
                     For counter As Integer = 0 To permission.Length - 1
                         If Not String.IsNullOrEmpty(permission(counter)) Then
                             If Not String.IsNullOrEmpty(sb.ToString()) Then
@@ -191,7 +191,7 @@ Partial Public Class BuiltinReports
                     Next
                 End If
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabase.SQL Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                     If isFullcontrol(permission) Then
 
@@ -205,28 +205,28 @@ Partial Public Class BuiltinReports
                                 strMembers = member.Members
                                 strUserName = member.Type
                                 strSubGroupMembers = member.SubGroup
-                                StoreEffecivePermissionFOLDERFILE(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "", "", "", "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, False, accountType)
+                                StoreEffectivePermissionForUserOLEDB(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "", "", "", "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, False, accountType)
                             Next
 
                         Else
-                            StoreEffecivePermissionFOLDERFILE(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "", "", "", "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, False, accountType)
+                            StoreEffectivePermissionForUserOLEDB(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "", "", "", "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, False, accountType)
                         End If
 
                     End If
 
                     ' An empty permission list is stored as the text Full control. Otherwise the
                     ' '#'-separated entries collected in sb are stored.
-                    If arrayIsNullOrEmpty(permission) Then
+                    If IsArrayEmpty(permission) Then
 
                         If effectivePermissionsSubGroup.Count > 0 Then
                             For Each member As Object In effectivePermissionsSubGroup
                                 strMembers = member.Members
                                 strUserName = member.Type
                                 strSubGroupMembers = member.SubGroup
-                                StoreEffecivePermissionFOLDERFILE(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "Full control", "", "", "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, False, accountType)
+                                StoreEffectivePermissionForUserOLEDB(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "Full control", "", "", "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, False, accountType)
                             Next
                         Else
-                            StoreEffecivePermissionFOLDERFILE(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "Full control", "", "", "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, False, accountType)
+                            StoreEffectivePermissionForUserOLEDB(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "Full control", "", "", "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, False, accountType)
 
                         End If
 
@@ -236,38 +236,38 @@ Partial Public Class BuiltinReports
                                 strMembers = member.Members
                                 strUserName = member.Type
                                 strSubGroupMembers = member.SubGroup
-                                StoreEffecivePermissionFOLDERFILE(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, sb.ToString(), "", "", "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, False, accountType)
+                                StoreEffectivePermissionForUserOLEDB(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, sb.ToString(), "", "", "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, False, accountType)
                             Next
                         Else
-                            StoreEffecivePermissionFOLDERFILE(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, sb.ToString(), "", "", "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, False, accountType)
+                            StoreEffectivePermissionForUserOLEDB(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, sb.ToString(), "", "", "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, False, accountType)
                         End If
 
                     End If
 
-                ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabase.MsAccess Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If isFullcontrol(permission) Then
                         If effectivePermissionsSubGroup.Count > 0 Then
                             For Each member As Object In effectivePermissionsSubGroup
                                 strMembers = member.Members
                                 strUserName = member.Type
                                 strSubGroupMembers = member.SubGroup
-                                StoreEffecivePermissionFOLDERFILEAccess(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "", "", "", accountType, "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, membersList)
+                                StoreEffectivePermissionForUser(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "", "", "", accountType, "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, membersList)
                             Next
                         Else
-                            StoreEffecivePermissionFOLDERFILEAccess(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "", "", "", accountType, "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, membersList)
+                            StoreEffectivePermissionForUser(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "", "", "", accountType, "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, membersList)
                         End If
 
                     End If
-                    If arrayIsNullOrEmpty(permission) Then
+                    If IsArrayEmpty(permission) Then
                         If effectivePermissionsSubGroup.Count > 0 Then
                             For Each member As Object In effectivePermissionsSubGroup
                                 strMembers = member.Members
                                 strUserName = member.Type
                                 strSubGroupMembers = member.SubGroup
-                                StoreEffecivePermissionFOLDERFILEAccess(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "Full control", "", "", accountType, "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, membersList)
+                                StoreEffectivePermissionForUser(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "Full control", "", "", accountType, "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, membersList)
                             Next
                         Else
-                            StoreEffecivePermissionFOLDERFILEAccess(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "Full control", "", "", accountType, "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, membersList)
+                            StoreEffectivePermissionForUser(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, "Full control", "", "", accountType, "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, membersList)
                         End If
 
                     Else
@@ -276,10 +276,10 @@ Partial Public Class BuiltinReports
                                 strMembers = member.Members
                                 strUserName = member.Type
                                 strSubGroupMembers = member.SubGroup
-                                StoreEffecivePermissionFOLDERFILEAccess(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, sb.ToString(), "", "", accountType, "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, membersList)
+                                StoreEffectivePermissionForUser(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, sb.ToString(), "", "", accountType, "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, membersList)
                             Next
                         Else
-                            StoreEffecivePermissionFOLDERFILEAccess(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, sb.ToString(), "", "", accountType, "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, membersList)
+                            StoreEffectivePermissionForUser(currentReportId, AssignedServerName, recplicateAcee, shareFolderPaths, resourcetype, accountAssignedGroup, sb.ToString(), "", "", accountType, "Explicitly assigned group", strMembers, strUserName, strSubGroupMembers, membersList)
                         End If
 
                     End If
@@ -290,7 +290,7 @@ Partial Public Class BuiltinReports
             ' Access rows get their member SIDs in a single update after all accounts are done.
             ' The list is joined with ';', so entries a and b are written as a;b, and no update is
             ' made when the list is empty.
-            If ADConnectionManager.BackEndDatabase = BackEndDatabase.MsAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 MemberSidstr = String.Empty
                 If membersList.Count > 0 Then
                     MemberSidstr = String.Join(";", membersList.ToArray)
@@ -393,7 +393,7 @@ Partial Public Class BuiltinReports
         Dim temp As String = String.Empty
         Try
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabase.SQL Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 ' Only the SQL back end is trimmed, and for any other back end an empty string is
                 ' returned. When a '<' is present, the first 185 characters are kept and "..." is
@@ -507,7 +507,7 @@ Partial Public Class BuiltinReports
 
                         If Not String.IsNullOrEmpty(assignedAccountSid) Then
                             Dim accountSid As New SecurityIdentifier(assignedAccountSid)
-                            GetAccountName(accountSid, path, permissoionList, accountType, "")
+                            TranslateAccountSid(accountSid, path, permissoionList, accountType, "")
                             If String.Equals(permissoionList, UNKNOWN_ACCOUNT, StringComparison.InvariantCultureIgnoreCase) Then
                                 WriteToLog(Err.Number, "Unable to translate the account" + Space(1) + acttName + Space(1) + "on" + Space(1) + path, "Built-in Reports", "SeperateUserAndGroupsFromAceListUsingDictionaryFolderFile")
                             End If

@@ -34,9 +34,9 @@ Partial Public Class BuiltinReports
                 col = objFSecurity.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
             End If
             GetServerName(objFSecurity, Username, strServerName)
-            GetInheritanceType(strFilePath, ObjectType)
-            strShareName = GetShareFolderNameFromUNCPath(gStrSerialUNCPath)
-            ' The share name comes from the scan root gStrSerialUNCPath, not from strFilePath, so
+            GetInitialPath(strFilePath, ObjectType)
+            strShareName = GetShareFolderNameFromUNCPath(strShareUNCPath)
+            ' The share name comes from the scan root strShareUNCPath, not from strFilePath, so
             ' every item in one scan gets the same share name. Only its last path segment is kept.
             strShareName = Path.GetFileName(strShareName)
             ' If ObjectType comes back as neither TYPE_FILE nor TYPE_FOLDER, the folder path and
@@ -48,8 +48,8 @@ Partial Public Class BuiltinReports
                 ' String.Equals here is ordinal and case-sensitive, so the scan root spelled with
                 ' different casing takes the other branch. For the root itself, the folder path is
                 ' the root and the folder name is its last segment.
-                If (String.Equals(gStrSerialUNCPath, strFilePath)) Then
-                    FolderPathOnly = gStrSerialUNCPath
+                If (String.Equals(strShareUNCPath, strFilePath)) Then
+                    FolderPathOnly = strShareUNCPath
                     strShareFolderName = GetShareFolderNameFromUNCPath(strFilePath)
                     strShareFolderName = Path.GetFileName(strShareFolderName)
                 Else
@@ -79,7 +79,7 @@ Partial Public Class BuiltinReports
                         PopulateFilePermissions(strShareName, strShareFolderName, strFilePath, Username, strServerName)
 
                     Else
-                        PopulateFolderPermissions(strShareName, strShareFolderName, strFilePath, Username, strServerName)
+                        PopulateFilePermissions(strShareName, strShareFolderName, strFilePath, Username, strServerName)
                     End If
                 End If
 
@@ -101,7 +101,7 @@ Partial Public Class BuiltinReports
                         PopulateDBWithBasicAccounts(ExcInh, strShareName, strShareFolderName, strFilePath, Username, InheritanceType, "", "", NotifyPropagateInh, ObjectType)
                     Else
 
-                        GetSelectedAccountsFromDB(ACEType, gStrSerialUNCPath, MainTable, MtFKiZ)
+                        GetSelectedAccountsFromDB(ACEType, strShareUNCPath, MainTable, MtFKiZ)
 
                         ' iMWy is read again after the call, so the value it holds once the call
                         ' returns decides whether this path is recorded.
@@ -199,7 +199,7 @@ PopulateDBWithBasicAccounts:
                                     ' Lists under the plain suffix are recorded with YES, and the
                                     ' "NI" lists below with NO. ALLOW_ONLY or DENY_ONLY carries
                                     ' the rule kind.
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.YES, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.YES, ObjectType)
 
                                     Exit For
                                 End If
@@ -213,7 +213,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If CommonPermissions.Contains(ACE) Then
                                 If (OnlyTopLevelFlag Or SubfolderFlag Or (InheritanceMode = 3 And IsExcInherited And IsExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.YES, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.YES, ObjectType)
 
                                     Exit For
                                 End If
@@ -227,7 +227,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If CommonPermissions.Contains(ACE) Then
                                 If (OnlyTopLevelFlag Or FilesOnlyFlag Or (InheritanceMode = 3 And IsExcInherited And IsExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.NO, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.NO, ObjectType)
 
                                     Exit For
                                 End If
@@ -241,7 +241,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If CommonPermissions.Contains(ACE) Then
                                 If (OnlyTopLevelFlag Or FilesOnlyFlag Or (InheritanceMode = 3 And IsExcInherited And IsExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.NO, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.NO, ObjectType)
 
                                     Exit For
                                 End If
@@ -258,7 +258,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If CommonPermissions.Contains(ACE) Then
                                 If (OnlyTopLevelFlag Or SubfolderFlag Or (InheritanceMode = 3 And IsExcInherited And IsExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.YES, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.YES, ObjectType)
 
                                     Exit For
                                 End If
@@ -273,7 +273,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If CommonPermissions.Contains(ACE) Then
                                 If (OnlyTopLevelFlag Or SubfolderFlag Or (InheritanceMode = 3 And IsExcInherited And IsExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.YES, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.YES, ObjectType)
 
                                     Exit For
                                 End If
@@ -288,7 +288,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If CommonPermissions.Contains(ACE) Then
                                 If (OnlyTopLevelFlag Or FilesOnlyFlag Or (InheritanceMode = 3 And IsExcInherited And IsExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.NO, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.NO, ObjectType)
 
                                     Exit For
                                 End If
@@ -304,7 +304,7 @@ PopulateDBWithBasicAccounts:
                             If CommonPermissions.Contains(ACE) Then
                                 If (OnlyTopLevelFlag Or FilesOnlyFlag Or (InheritanceMode = 3 And IsExcInherited And IsExcExplicit)) Then
 
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.NO, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.NO, ObjectType)
                                     Exit For
                                 End If
                             End If
@@ -356,7 +356,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If ACE = "FullControl" Then
                                 If (OnlyTopLevelFlag Or SubfolderFlag Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.YES, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.YES, ObjectType)
 
                                     Exit For
                                 End If
@@ -370,7 +370,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If ACE = "FullControl" Then
                                 If (OnlyTopLevelFlag Or SubfolderFlag Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.YES, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.YES, ObjectType)
 
                                     Exit For
                                 End If
@@ -384,7 +384,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If ACE = "FullControl" Then
                                 If (OnlyTopLevelFlag Or FilesOnlyFlag Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.NO, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.NO, ObjectType)
 
                                     Exit For
                                 End If
@@ -398,7 +398,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If ACE = "FullControl" Then
                                 If (OnlyTopLevelFlag Or FilesOnlyFlag Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.NO, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.ALLOW_ONLY, BuiltinReports.NO, ObjectType)
 
                                     Exit For
                                 End If
@@ -412,7 +412,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If ACE = "FullControl" Then
                                 If (OnlyTopLevelFlag Or SubfolderFlag Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.YES, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.YES, ObjectType)
 
                                     Exit For
                                 End If
@@ -426,7 +426,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If ACE = "FullControl" Then
                                 If (OnlyTopLevelFlag Or SubfolderFlag Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.YES, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.YES, ObjectType)
 
                                     Exit For
                                 End If
@@ -440,7 +440,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If ACE = "FullControl" Then
                                 If (OnlyTopLevelFlag Or FilesOnlyFlag Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.NO, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.NO, ObjectType)
 
                                     Exit For
                                 End If
@@ -454,7 +454,7 @@ PopulateDBWithBasicAccounts:
                         For Each ACE As String In arlAcessList
                             If ACE = "FullControl" Then
                                 If (OnlyTopLevelFlag Or FilesOnlyFlag Or (InheritanceMode = 3 And ExcInherited And ExcExplicit)) Then
-                                    PopulateDBWithBasicAccounts(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.NO, ObjectType)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ACE, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.NO, ObjectType)
                                     Exit For
                                 End If
                             End If

@@ -40,13 +40,13 @@ Partial Public Class BuiltinReports
         Dim blnIsValidMatch As Boolean = False
         Try
             strServerName = ServerName
-            UpdateStatus(ep, strFullName, "", False, False)
-            ' The share column is taken from strCurrentTopDir, not strShareName, and only its last
+            ShowDetailedProgressTrack(ep, strFullName, "", False, False)
+            ' The share column is taken from strShareUNCPath, not strShareName, and only its last
             ' path segment is kept.
-            strShareOwner = GetShareFolderNameFromUNCPath(strCurrentTopDir)
+            strShareOwner = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strShareOwner = Path.GetFileName(strShareOwner)
             Dim strAccountDomain As String = String.Empty
-            GetAccountDetailsFromSid(eSecurity.IdentityReference, strServerName, strDomainAndName, Flags, strAccountDomain)
+            TranslateAccountSid(eSecurity.IdentityReference, strServerName, strDomainAndName, Flags, strAccountDomain)
             Dim strAssLocation As String = String.Empty
             If Flags = "User" Then
                 ' A user's own domain is used to find a domain controller, unless it is empty, a
@@ -63,7 +63,7 @@ Partial Public Class BuiltinReports
             blnhasMatches = False
             ' blnhasMatches comes back True when the rights are divided into '#'-separated parts
             ' in strInheritedPermissions.
-            strPermission = GetEffectivePermission(eSecurity.FileSystemRights, blnhasMatches, strInheritedPermissions)
+            strPermission = InterpretAccessMaskBasicRights(eSecurity.FileSystemRights, blnhasMatches, strInheritedPermissions)
             If (blnhasMatches = False) Then
                 ActualUserPermission = strPermission
             Else
@@ -90,13 +90,13 @@ Partial Public Class BuiltinReports
             End If
             If Flags = "Alias" Or Flags = "Group" Then
                 strAccountType = "Group"
-                id = ObjectType.otGroup
+                id = ObjectType.Group
             ElseIf (Flags = "User") Or strDomainAndName = UNKNOWN_ACCOUNT Then
                 strAccountType = "User"
-                id = ObjectType.otUser
+                id = ObjectType.User
             ElseIf Flags = "Well Known Sid" Then
                 strAccountType = "Well Known Sid"
-                id = ObjectType.otWellKnown
+                id = ObjectType.WellKnownSid
             End If
             ' If Tboj4Z holds non-blank text, fsTfN is set and the entry is left before anything
             ' is queued or reported.
@@ -108,7 +108,7 @@ Partial Public Class BuiltinReports
             End If
             ' Groups are not expanded here. They are queued in gg together with the row data
             ' already computed for this entry.
-            If (id = ObjectType.otGroup And Not strDomainAndName = UNKNOWN_ACCOUNT) Then
+            If (id = ObjectType.Group And Not strDomainAndName = UNKNOWN_ACCOUNT) Then
                 Dim objGroupMember As GroupMemeberInfo = New GroupMemeberInfo
                 objGroupMember.ServerName = ServerName
                 objGroupMember.strShareName = strShareName
@@ -124,7 +124,7 @@ Partial Public Class BuiltinReports
                 objGroupMember.objType = id
                 objGroupMember.strDomainName = StrDomainName
                 gg.Add(objGroupMember)
-            ElseIf (id = ObjectType.otUser) Then
+            ElseIf (id = ObjectType.User) Then
                 If Not String.IsNullOrEmpty(strAssLocation) Then
                     For Each strOU As KeyValuePair(Of String, DomainDCInfo) In gf
                         If String.Equals(strOU.Key, strAssLocation, StringComparison.InvariantCultureIgnoreCase) Then
@@ -142,7 +142,7 @@ Partial Public Class BuiltinReports
                         ' it. Another caller may have added the same domain since that lookup, and
                         ' Dictionary.Add throws on a duplicate key.
                         SyncLock (gf)
-                            GetDomainControllerName(strAssLocation, strOUContent, strDCName, strUserName, strUserPAssword, IsHasOperation)
+                            GetDomainControllerInfo(strAssLocation, strOUContent, strDCName, strUserName, strUserPAssword, IsHasOperation)
 
                             ' When no domain controller is found, the failure is only logged and
                             ' nothing is cached, so the next entry for this domain queries again.
@@ -214,22 +214,22 @@ Partial Public Class BuiltinReports
                 ' non-empty part, so empty pieces from a leading or trailing '#' are skipped.
                 If blnhasMatches = False Then
                     If Not blnIsValidMatch = True Then
-                        AddToReport(MtFKiZ, AssignedServerName, strShareOwner, strFileName, strFullName, strDomainAndName, strPermission, strIsInherited, ApplyTo, strAccountType, strAccessType, "", "Explicitly assigned", False)
+                        StoreFolderSecurity(MtFKiZ, AssignedServerName, strShareOwner, strFileName, strFullName, strDomainAndName, strPermission, strIsInherited, ApplyTo, strAccountType, strAccessType, "", "Explicitly assigned", False)
                     End If
                 ElseIf blnhasMatches = True Then
                     Dim strFinalPermissions As String() = Split(strInheritedPermissions, "#")
                     For Each strValue As String In strFinalPermissions
                         If Not String.IsNullOrEmpty(strValue) Then
                             If Not blnIsValidMatch = True Then
-                                AddToReport(MtFKiZ, AssignedServerName, strShareOwner, strFileName, strFullName, strDomainAndName, strValue, strIsInherited, ApplyTo, strAccountType, strAccessType, "", "Explicitly assigned", False)
+                                StoreFolderSecurity(MtFKiZ, AssignedServerName, strShareOwner, strFileName, strFullName, strDomainAndName, strValue, strIsInherited, ApplyTo, strAccountType, strAccessType, "", "Explicitly assigned", False)
                             End If
                         End If
                     Next
                 End If
-            ElseIf (id = ObjectType.otWellKnown) Then
+            ElseIf (id = ObjectType.WellKnownSid) Then
                 ' Well-known SIDs are written directly, with no account status lookup and no
                 ' filtering.
-                AddToReport(MtFKiZ, AssignedServerName, strShareOwner, strFileName, strFullName, strDomainAndName, strPermission, strIsInherited, ApplyTo, strAccountType, strAccessType, "", "Explicitly assigned", False)
+                StoreFolderSecurity(MtFKiZ, AssignedServerName, strShareOwner, strFileName, strFullName, strDomainAndName, strPermission, strIsInherited, ApplyTo, strAccountType, strAccessType, "", "Explicitly assigned", False)
             End If
         Catch ex As Exception
             ' A failure is logged and ends this entry only; any rows already added stay in the
@@ -257,7 +257,7 @@ Partial Public Class BuiltinReports
         Dim strMembers As New List(Of String)
         Dim TraversalGroups As New List(Of String)
         Try
-            If objType = ObjectType.otGroup Then
+            If objType = ObjectType.Group Then
                 If strTraversalOrganization.Contains(INHERITEDFRO) Then
                     strTraversalOrganization = strObjectName
                 Else
@@ -322,7 +322,7 @@ Partial Public Class BuiltinReports
             End If
 
 
-            UpdateStatus(ep, CurrentGroup, String.Empty, True, False)
+            ShowDetailedProgressTrack(ep, CurrentGroup, String.Empty, True, False)
             ' Level 2 returns LOCALGROUP_MEMBERS_INFO_2 records. A maximum length of -1 asks for
             ' all entries in one buffer, so there is no resume loop. Only the bare group name is
             ' accepted here.
@@ -357,8 +357,8 @@ Partial Public Class BuiltinReports
                                     ' A direct member is credited to this group alone, e.g.
                                     ' "Inherited from:Admins", with no space after the colon.
                                     TraversalOrder = INHERITEDFRO & GroupName
-                                    AddToReport(MtFKiZ, ServerName, ShareName, ShareFolderName, ShareFolderPath, DomainandName, Permissions, Inherited, ApplyTo, strAccountType, AccessType, "", TraversalOrder, False)
-                                    GetActualDACLMemberPermissionsAndApplicationLevel(ServerName, strUserSidValue, DomainandName, strAccountType, TraversalOrder)
+                                    StoreFolderSecurity(MtFKiZ, ServerName, ShareName, ShareFolderName, ShareFolderPath, DomainandName, Permissions, Inherited, ApplyTo, strAccountType, AccessType, "", TraversalOrder, False)
+                                    StoreUserInfo(ServerName, strUserSidValue, DomainandName, strAccountType, TraversalOrder)
                                 ElseIf (tmpbuf.SidUsage = 2) And (tmpbuf.SidUsage <> 5) Then
                                     ' Each nested group extends the chain, e.g. "Inherited
                                     ' from:Admins" with member "DOM\Ops" gives "Inherited
@@ -386,7 +386,7 @@ Partial Public Class BuiltinReports
                                 End If
                             Next
                         End If
-                        gx(bufptr)
+                        NetApiBufferFree(bufptr)
                     End If
                 End If
 
@@ -429,9 +429,9 @@ Partial Public Class BuiltinReports
                             ' A direct member is credited to this group alone, e.g. "Inherited
                             ' from:Admins".
                             TraversalOrder = INHERITEDFRO & GroupName
-                            AddToReport(MtFKiZ, ServerName, ShareName, ShareFolderName, ShareFolderPath, DomainandName, Permissions, Inherited, ApplyTo, strAccountType, AccessType, "", TraversalOrder, False)
+                            StoreFolderSecurity(MtFKiZ, ServerName, ShareName, ShareFolderName, ShareFolderPath, DomainandName, Permissions, Inherited, ApplyTo, strAccountType, AccessType, "", TraversalOrder, False)
 
-                            GetActualDACLMemberPermissionsAndApplicationLevel(ServerName, strUserSidValue, DomainandName, strAccountType, TraversalOrder)
+                            StoreUserInfo(ServerName, strUserSidValue, DomainandName, strAccountType, TraversalOrder)
 
                         ElseIf (tmpbuf.SidUsage = 2) And (tmpbuf.SidUsage <> 5) Then
                             If (Not String.IsNullOrEmpty(TraversalOrder)) Then
@@ -454,7 +454,7 @@ Partial Public Class BuiltinReports
 
 
                 End If
-                gx(bufptr)
+                NetApiBufferFree(bufptr)
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetLocalCustomGroupMemberhipForNestedGroups")

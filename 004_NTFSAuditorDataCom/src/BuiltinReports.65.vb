@@ -135,7 +135,7 @@ Partial Public Class BuiltinReports
             End If
             ' The per-ACE detail rows are written only when the ACE list call returns True for
             ' this folder.
-            If VulnerabilitiesACEListForBrokenInheritance(MainTable, strFilePath, strShareFolderName, strShareName, strSubFolderPath, str, "", "", False) Then
+            If StoreFolderProperties(MainTable, strFilePath, strShareFolderName, strShareName, strSubFolderPath, str, "", "", False) Then
                 VulnerabilitiesListForBrokenInheritance(strShareFolderName, strShareName, strSubFolderPath, strFilePath, str, declareDomain)
             End If
 
@@ -150,7 +150,7 @@ Partial Public Class BuiltinReports
             If IncludeErrorDetails AndAlso Not String.IsNullOrEmpty(strErrorMessage) Then
                 ' For the Jet backend the stored text is shortened before the error suffix is
                 ' added, because Jet text fields hold at most 255 characters.
-                If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndType.Jet) Then
+                If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     ' This is an exact text match, so a localized or reworded framework message is
                     ' kept in full.
                     If String.Equals(strErrorMessage, "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters.") Then
@@ -170,8 +170,8 @@ Partial Public Class BuiltinReports
 
                 ' In error rows each name gets the message appended as " <message> ". The last
                 ' argument True marks the row as an error row.
-                VulnerabilitiesACEListForBrokenInheritance(MainTable, strFilePath, strShareFolderName & " " & "<" & strErrorMessage & ">" & " ", strShareName & " " & "<" & strErrorMessage & ">" & " ", strSubFolderPath & " " & "<" & strErrorMessage & ">" & " ", str, "", PerType, True)
-                VulnerabilitiesListMainFolderForBrokenInheritance(strMainTableName, strFilePath, strShareFolderName & " " & "<" & strErrorMessage & ">" & " ", strShareName & " " & "<" & strErrorMessage & ">" & " ", strSubFolderPath & " " & "<" & strErrorMessage & ">" & " ", PerType, strACEPermission, strIsInherited, strApplyTo, strACEType, "", "", "", "", "", "", strSitePath, True, "")
+                StoreFolderProperties(MainTable, strFilePath, strShareFolderName & " " & "<" & strErrorMessage & ">" & " ", strShareName & " " & "<" & strErrorMessage & ">" & " ", strSubFolderPath & " " & "<" & strErrorMessage & ">" & " ", str, "", PerType, True)
+                StoreACEDetailsForSecurityVulnerabilities(strMainTableName, strFilePath, strShareFolderName & " " & "<" & strErrorMessage & ">" & " ", strShareName & " " & "<" & strErrorMessage & ">" & " ", strSubFolderPath & " " & "<" & strErrorMessage & ">" & " ", PerType, strACEPermission, strIsInherited, strApplyTo, strACEType, "", "", "", "", "", "", strSitePath, True, "")
             End If
         Finally
             objDACL = Nothing : objAuthRules = Nothing
@@ -251,7 +251,7 @@ Partial Public Class BuiltinReports
             ' is broken. A folder with no rules at all gives no rows either.
             If lstInheritedAccounts.Count = 0 Then
                 For Each rule As FileSystemAccessRule In objAuthRules
-                    GetAccountDetailsFromSid(rule.IdentityReference, strServerName, strUserName, strAccountType, "")
+                    TranslateAccountSid(rule.IdentityReference, strServerName, strUserName, strAccountType, "")
                     bIsExplicit = False
                     strPermissions = getFilesystemRightsAndPermission(rule.FileSystemRights, bIsExplicit, activePermissions)
                     strApplyTo = GetApplyTo(rule.InheritanceFlags, rule.PropagationFlags, strSubFolderPath)
@@ -409,13 +409,13 @@ Partial Public Class BuiltinReports
                                 SubGroupMembers = objMemGroupDetails.Members
                                 memberType = objMemGroupDetails.Type
                                 subGroup = objMemGroupDetails.SubGroup
-                                VulnerabilitiesListMainFolderForBrokenInheritance(strMainTableName, AssignedServerName, strRootShareName, strShareFolderName, strSubFolderPath, strUserName, sb.ToString(), strIsInherited, strApplyTo, strACEPermission, strACEType, strMemberType, sbAllowedPermission.ToString(), SubGroupMembers.ToString(), memberType.ToString(), subGroup.ToString(), strSitePath, False, "")
+                                StoreACEDetailsForSecurityVulnerabilities(strMainTableName, AssignedServerName, strRootShareName, strShareFolderName, strSubFolderPath, strUserName, sb.ToString(), strIsInherited, strApplyTo, strACEPermission, strACEType, strMemberType, sbAllowedPermission.ToString(), SubGroupMembers.ToString(), memberType.ToString(), subGroup.ToString(), strSitePath, False, "")
                             Next
                         Else
-                            VulnerabilitiesListMainFolderForBrokenInheritance(strMainTableName, AssignedServerName, strRootShareName, strShareFolderName, strSubFolderPath, strUserName, sb.ToString(), strIsInherited, strApplyTo, strACEPermission, strACEType, strMemberType, sbAllowedPermission.ToString(), SubGroupMembers.ToString(), memberType.ToString(), subGroup.ToString(), strSitePath, False, "")
+                            StoreACEDetailsForSecurityVulnerabilities(strMainTableName, AssignedServerName, strRootShareName, strShareFolderName, strSubFolderPath, strUserName, sb.ToString(), strIsInherited, strApplyTo, strACEPermission, strACEType, strMemberType, sbAllowedPermission.ToString(), SubGroupMembers.ToString(), memberType.ToString(), subGroup.ToString(), strSitePath, False, "")
                         End If
                     Else
-                        VulnerabilitiesListMainFolderForBrokenInheritance(strMainTableName, AssignedServerName, strRootShareName, strShareFolderName, strSubFolderPath, strUserName, sb.ToString(), strIsInherited, strApplyTo, strACEPermission, strACEType, strMemberType, sbAllowedPermission.ToString(), SubGroupMembers.ToString(), memberType.ToString(), subGroup.ToString(), strSitePath, False, "")
+                        StoreACEDetailsForSecurityVulnerabilities(strMainTableName, AssignedServerName, strRootShareName, strShareFolderName, strSubFolderPath, strUserName, sb.ToString(), strIsInherited, strApplyTo, strACEPermission, strACEType, strMemberType, sbAllowedPermission.ToString(), SubGroupMembers.ToString(), memberType.ToString(), subGroup.ToString(), strSitePath, False, "")
                     End If
                     ' These are reset per rule so that member values do not carry over into the
                     ' next rule's row.
@@ -444,7 +444,7 @@ Partial Public Class BuiltinReports
         Dim strUserName As String = ""
         Try
             For Each rule As FileSystemAccessRule In objAuthRules
-                GetAccountDetailsFromSid(rule.IdentityReference, strServerName, strUserName, "", "")
+                TranslateAccountSid(rule.IdentityReference, strServerName, strUserName, "", "")
                 ' Only inherited rules add a name. An empty list therefore means every rule on the
                 ' folder is explicit.
                 If rule.IsInherited Then

@@ -92,7 +92,7 @@ Partial Public Class BuiltinReports
                 Me.WriteToStatusFile(ValidatorInfo, strValidatePath)
             End If
             ' Deny details are gathered only when the folder row was inserted.
-            If InsertDenyAccess(MainTable, strStartPath, strshareName, strsharedfolder, strValidatePath, strExecutableFileStatus, "", "", False) Then
+            If StoreFolderProperties(MainTable, strStartPath, strshareName, strsharedfolder, strValidatePath, strExecutableFileStatus, "", "", False) Then
                 GetDenyAccessSidDetails(strshareName, strsharedfolder, strValidatePath, strStartPath, strExecutableFileStatus, strDomainName)
             End If
             Exit Sub
@@ -112,7 +112,7 @@ Partial Public Class BuiltinReports
                     ' shortened, and names and paths are cut before the error text is appended. A
                     ' 250-character path keeps its first 170 characters, followed by " <message>
                     ' ".
-                    If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         If ExceptionMessage = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
                             ExceptionMessage = "The specified path, file name, or both are too long."
                         End If
@@ -129,9 +129,9 @@ Partial Public Class BuiltinReports
                         End If
                     End If
 
-                    InsertDenyAccess(MainTable, strStartPath, strshareName & " <" & ExceptionMessage & "> ", strsharedfolder & " <" & ExceptionMessage & "> ", strValidatePath & " <" & ExceptionMessage & "> ", strExecutableFileStatus, "", strAccountName, True)
+                    StoreFolderProperties(MainTable, strStartPath, strshareName & " <" & ExceptionMessage & "> ", strsharedfolder & " <" & ExceptionMessage & "> ", strValidatePath & " <" & ExceptionMessage & "> ", strExecutableFileStatus, "", strAccountName, True)
 
-                    InsertDenyAccessInSummary(strMyTargetTable2, strStartPath, strshareName & " <" & ExceptionMessage & "> ", strsharedfolder & " <" & ExceptionMessage & "> ", strValidatePath & " <" & ExceptionMessage & "> ", strAccountName, strObjectType, strAccountStatus, strAccountDomain, strPermission, "", "", "", "", "", "", strFileAuditStatus, True, "")
+                    StoreACEDetailsForSecurityVulnerabilities(strMyTargetTable2, strStartPath, strshareName & " <" & ExceptionMessage & "> ", strsharedfolder & " <" & ExceptionMessage & "> ", strValidatePath & " <" & ExceptionMessage & "> ", strAccountName, strObjectType, strAccountStatus, strAccountDomain, strPermission, "", "", "", "", "", "", strFileAuditStatus, True, "")
                 End If
             End If
             ' This clears the Err object so a stale number cannot reach later Err.Number checks
@@ -241,13 +241,13 @@ Partial Public Class BuiltinReports
                         objObjectType = mGlob.ObjectType.User
                     ElseIf strActualDomainName = "Well Known Sid" Then
                         strObjectType = "Well Known Sid"
-                        objObjectType = mGlob.ObjectType.WellKnown
+                        objObjectType = mGlob.ObjectType.WellKnownSid
                     End If
                     ' Account status is looked up only for users, and only when a domain
                     ' controller name is available.
                     If strActualDomainName = "User" Then
                         If (Not String.IsNullOrEmpty(strDomainName)) Then
-                            AssignedDomainController = GetDomainControllerName(strDomainName, objdomainName, objContext, blnDomainControllerFound,
+                            AssignedDomainController = GetDomainControllerInfo(strDomainName, objdomainName, objContext, blnDomainControllerFound,
                                                                objOptions, blnDomainAssigned, objAccount, objAccountName)
                             If AssignedDomainController = String.Empty Then
                                 WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "VulnerabilitiesACEListForDenyAccess")
@@ -421,14 +421,14 @@ Partial Public Class BuiltinReports
                                             strDistinguishednameMember = objMember.Members
                                             strSubMemberType = objMember.Type
                                             strSubGroupMember = objMember.SubGroup
-                                            InsertDenyAccessInSummary(strMyTargetTable2, AssignedServerName, strShareFolderName, strsharedfolder, strValidatePath, strActualAccountName, mystringbuilder1.ToString(), strIsInheritedFrom, strApplyTo, strObjectType, strPermission, strInheritFrom, mystringbuilder2.ToString(), strDistinguishednameMember.ToString(), strSubMemberType.ToString(), strSubGroupMember.ToString(), strContainerPath, False, "")
+                                            StoreACEDetailsForSecurityVulnerabilities(strMyTargetTable2, AssignedServerName, strShareFolderName, strsharedfolder, strValidatePath, strActualAccountName, mystringbuilder1.ToString(), strIsInheritedFrom, strApplyTo, strObjectType, strPermission, strInheritFrom, mystringbuilder2.ToString(), strDistinguishednameMember.ToString(), strSubMemberType.ToString(), strSubGroupMember.ToString(), strContainerPath, False, "")
                                         Next
                                     Else
-                                        InsertDenyAccessInSummary(strMyTargetTable2, AssignedServerName, strShareFolderName, strsharedfolder, strValidatePath, strActualAccountName, mystringbuilder1.ToString(), strIsInheritedFrom, strApplyTo, strObjectType, strPermission, strInheritFrom, mystringbuilder2.ToString(), strDistinguishednameMember.ToString(), strSubMemberType.ToString(), strSubGroupMember.ToString(), strContainerPath, False, "")
+                                        StoreACEDetailsForSecurityVulnerabilities(strMyTargetTable2, AssignedServerName, strShareFolderName, strsharedfolder, strValidatePath, strActualAccountName, mystringbuilder1.ToString(), strIsInheritedFrom, strApplyTo, strObjectType, strPermission, strInheritFrom, mystringbuilder2.ToString(), strDistinguishednameMember.ToString(), strSubMemberType.ToString(), strSubGroupMember.ToString(), strContainerPath, False, "")
                                     End If
 
                                 Else
-                                    InsertDenyAccessInSummary(strMyTargetTable2, AssignedServerName, strShareFolderName, strsharedfolder, strValidatePath, strActualAccountName, mystringbuilder1.ToString(), strIsInheritedFrom, strApplyTo, strObjectType, strPermission, strInheritFrom, mystringbuilder2.ToString(), strDistinguishednameMember.ToString(), strSubMemberType.ToString(), strSubGroupMember.ToString(), strContainerPath, False, "")
+                                    StoreACEDetailsForSecurityVulnerabilities(strMyTargetTable2, AssignedServerName, strShareFolderName, strsharedfolder, strValidatePath, strActualAccountName, mystringbuilder1.ToString(), strIsInheritedFrom, strApplyTo, strObjectType, strPermission, strInheritFrom, mystringbuilder2.ToString(), strDistinguishednameMember.ToString(), strSubMemberType.ToString(), strSubGroupMember.ToString(), strContainerPath, False, "")
 
                                 End If
                                 Exit For
@@ -441,15 +441,15 @@ Partial Public Class BuiltinReports
                                     strDistinguishednameMember = objMember.Members
                                     strSubMemberType = objMember.Type
                                     strSubGroupMember = objMember.SubGroup
-                                    InsertDenyAccessInSummary(strMyTargetTable2, AssignedServerName, strShareFolderName, strsharedfolder, strValidatePath, strActualAccountName, mystringbuilder1.ToString(), strIsInheritedFrom, strApplyTo, strObjectType, strPermission, strInheritFrom, mystringbuilder2.ToString(), strDistinguishednameMember.ToString(), strSubMemberType.ToString(), strSubGroupMember.ToString(), strContainerPath, False, "")
+                                    StoreACEDetailsForSecurityVulnerabilities(strMyTargetTable2, AssignedServerName, strShareFolderName, strsharedfolder, strValidatePath, strActualAccountName, mystringbuilder1.ToString(), strIsInheritedFrom, strApplyTo, strObjectType, strPermission, strInheritFrom, mystringbuilder2.ToString(), strDistinguishednameMember.ToString(), strSubMemberType.ToString(), strSubGroupMember.ToString(), strContainerPath, False, "")
 
                                 Next
                             Else
-                                InsertDenyAccessInSummary(strMyTargetTable2, AssignedServerName, strShareFolderName, strsharedfolder, strValidatePath, strActualAccountName, mystringbuilder1.ToString(), strIsInheritedFrom, strApplyTo, strObjectType, strPermission, strInheritFrom, mystringbuilder2.ToString(), strDistinguishednameMember.ToString(), strSubMemberType.ToString(), strSubGroupMember.ToString(), strContainerPath, False, "")
+                                StoreACEDetailsForSecurityVulnerabilities(strMyTargetTable2, AssignedServerName, strShareFolderName, strsharedfolder, strValidatePath, strActualAccountName, mystringbuilder1.ToString(), strIsInheritedFrom, strApplyTo, strObjectType, strPermission, strInheritFrom, mystringbuilder2.ToString(), strDistinguishednameMember.ToString(), strSubMemberType.ToString(), strSubGroupMember.ToString(), strContainerPath, False, "")
 
                             End If
                         Else
-                            InsertDenyAccessInSummary(strMyTargetTable2, AssignedServerName, strShareFolderName, strsharedfolder, strValidatePath, strActualAccountName, mystringbuilder1.ToString(), strIsInheritedFrom, strApplyTo, strObjectType, strPermission, strInheritFrom, mystringbuilder2.ToString(), strDistinguishednameMember.ToString(), strSubMemberType.ToString(), strSubGroupMember.ToString(), strContainerPath, False, "")
+                            StoreACEDetailsForSecurityVulnerabilities(strMyTargetTable2, AssignedServerName, strShareFolderName, strsharedfolder, strValidatePath, strActualAccountName, mystringbuilder1.ToString(), strIsInheritedFrom, strApplyTo, strObjectType, strPermission, strInheritFrom, mystringbuilder2.ToString(), strDistinguishednameMember.ToString(), strSubMemberType.ToString(), strSubGroupMember.ToString(), strContainerPath, False, "")
                         End If
                     End If
 
@@ -594,7 +594,7 @@ Partial Public Class BuiltinReports
             strDomainController = String.Empty
             strUserName = String.Empty
             If (Not String.IsNullOrEmpty(strDomainName) AndAlso Not blnDomainNameSame) Then
-                AssignedDomainController = GetDomainControllerName(strDomainName, objDomainName, objContext, blnDomainControllerFound,
+                AssignedDomainController = GetDomainControllerInfo(strDomainName, objDomainName, objContext, blnDomainControllerFound,
                                                 objOptions, blnDomainAssigned, objAccount, objAccountName)
                 If AssignedDomainController = String.Empty Then
                     WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "GetVulnerabilitiesSubFolderForEffectiveAccess")

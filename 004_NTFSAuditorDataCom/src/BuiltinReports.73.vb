@@ -313,7 +313,7 @@ Partial Public Class BuiltinReports
                 WriteToStatusFile(ValidatorInfo, strFolderPath)
             End If
             ' The Everyone entries are logged only when the folder row was stored.
-            If LogShareFolderDetails(MainTable, strServerName, strShareName, strFolderName, strFolderPath, strOwner, "", "", False) Then
+            If StoreFolderProperties(MainTable, strServerName, strShareName, strFolderName, strFolderPath, strOwner, "", "", False) Then
                 VulnerabilitiesACEListForEveryOne(strShareName, strFolderName, strFolderPath, strServerName, strOwner, strDomainName)
             End If
             Return
@@ -345,8 +345,8 @@ Partial Public Class BuiltinReports
                 End If
                 ' The message is appended in angle brackets to the share, folder and path values
                 ' alike, e.g. "Data <Access denied> ".
-                LogFolderErrorDetails(MainTable, strServerName, strShareName & " <" & strErrorMessage & "> ", strFolderName & " <" & strErrorMessage & "> ", strFolderPath & " <" & strErrorMessage & "> ", strOwner, "", strAcaName, True)
-                LogVulnerabilityErrorDetails(strMainTable2, strServerName, strShareName & " <" & strErrorMessage & "> ", strFolderName & " <" & strErrorMessage & "> ", strFolderPath & " <" & strErrorMessage & "> ", strAcaName, strAccessType, strInheritedFrom, strApplyTo, strAccountType, "", "", "", "", "", "", True, "")
+                StoreFolderProperties(MainTable, strServerName, strShareName & " <" & strErrorMessage & "> ", strFolderName & " <" & strErrorMessage & "> ", strFolderPath & " <" & strErrorMessage & "> ", strOwner, "", strAcaName, True)
+                StoreACEDetailsForSecurityVulnerabilities(strMainTable2, strServerName, strShareName & " <" & strErrorMessage & "> ", strFolderName & " <" & strErrorMessage & "> ", strFolderPath & " <" & strErrorMessage & "> ", strAcaName, strAccessType, strInheritedFrom, strApplyTo, strAccountType, "", "", "", "", "", "", True, "")
             End If
             Return
         Finally
@@ -531,7 +531,7 @@ Partial Public Class BuiltinReports
                         Next
                     End If
 
-                    LogAuditVulnerabilityScan(strMainTable2, AssignedServerName, strShareFolderName2008, strFolderName, strFolderPath, strAccountName, sb.ToString(), strInheritedFrom, strApplyTo, userType, userADDes, strVulnerabilityITEMS, sbPermissiontype.ToString(), strUserperm.ToString(), strWellknownperm.ToString(), additonalInfo.ToString(), strfolderinherit, False, "")
+                    StoreACEDetailsForSecurityVulnerabilities(strMainTable2, AssignedServerName, strShareFolderName2008, strFolderName, strFolderPath, strAccountName, sb.ToString(), strInheritedFrom, strApplyTo, userType, userADDes, strVulnerabilityITEMS, sbPermissiontype.ToString(), strUserperm.ToString(), strWellknownperm.ToString(), additonalInfo.ToString(), strfolderinherit, False, "")
 
                 End If
                 ' These are reset after every rule, whether or not it matched Everyone.

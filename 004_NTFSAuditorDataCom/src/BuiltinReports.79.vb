@@ -46,9 +46,9 @@ Partial Public Class BuiltinReports
             End If
 
 
-            Call GetGroupPathFromGroupName(GroupPath1, strGroupPath, objDCDetails.DomainName, objDCDetails.DCName, objDCDetails.UserName, objDCDetails.Password, blnHasRights)
+            Call GetUserADsPath(GroupPath1, strGroupPath, objDCDetails.DomainName, objDCDetails.DCName, objDCDetails.UserName, objDCDetails.Password, blnHasRights)
             If Not fsTfN AndAlso Not String.IsNullOrEmpty(strGroupPath) Then
-                Call GetUserPathFromUserName(userpath, strUserPath, objDCDetails.DomainName, objDCDetails.DCName, objDCDetails.UserName, objDCDetails.Password, blnHasRights)
+                Call GetUserADsPath(userpath, strUserPath, objDCDetails.DomainName, objDCDetails.DCName, objDCDetails.UserName, objDCDetails.Password, blnHasRights)
                 If (Not String.IsNullOrEmpty(strUserPath)) Then
                     GetGroupTokenFrompath(strGroupPath, blnHasRights, objDCDetails.UserName, objDCDetails.Password, lngGroupToken)
                     GetUserTokenFormPath(strUserPath, blnHasRights, objDCDetails.UserName, objDCDetails.Password, lngUserToken)
@@ -281,7 +281,7 @@ Partial Public Class BuiltinReports
             If Not ContainsText(strGroupname, strDomainName) Then
                 strGroupname = strDomainName & "/" & strGroupname
             End If
-            If Not ContainsString(strGroupname, "LDAP://") Then
+            If Not ContainsText(strGroupname, "LDAP://") Then
                 strGroupname = "LDAP://" & strGroupname
             End If
 
@@ -346,13 +346,13 @@ Partial Public Class BuiltinReports
                 Exit Function
             Else
 
-                GetGroupPathFromGroupName("BUILTIN/ADMINISTRATORS", strAdministrators, strDomain, strDomainController, strUserName, strPassword, blnHasRights)
+                GetUserADsPath("BUILTIN/ADMINISTRATORS", strAdministrators, strDomain, strDomainController, strUserName, strPassword, blnHasRights)
                 If strAdministrators = "" Then
                     Exit Function
                 End If
 
 
-                GetUserPathFromUserName(userpath, strUserpath, strDomain, strDomainController, strUserName, strPassword, blnHasRights)
+                GetUserADsPath(userpath, strUserpath, strDomain, strDomainController, strUserName, strPassword, blnHasRights)
                 If strUserpath = "" Then
                     Exit Function
                 End If
@@ -403,7 +403,7 @@ Partial Public Class BuiltinReports
         Try
             db = DatabaseName.Substring(DatabaseName.LastIndexOf("\") + 1)
 
-            If ADConnectionManager.BackEndDatabase = BackendDB.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 oConn = CreateObject("ADODB.Connection")
                 rs = CreateObject("ADODB.Recordset")
@@ -425,7 +425,7 @@ Partial Public Class BuiltinReports
 
                 CloseConnection(oConn)
 
-            ElseIf ADConnectionManager.BackEndDatabase = BackendDB.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 db = ADConnectionManager.GetSQLDBName()
                 If OpenDBConnectionEx(oConn, db) Then
                     If OpenRecordsetEx(oConn, rs, "Select * from [" & _

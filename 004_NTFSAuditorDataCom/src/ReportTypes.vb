@@ -170,6 +170,64 @@ Public Enum CredUIReturnCodes As Integer
 End Enum
 
 ''' <summary>The lock the report writers of one BuiltinReports share (mobjReportSync).</summary>
+''' <summary>
+''' BuiltinReports.InheritanceMode as the report selection sets it: which ACEs the search reports
+''' weigh (0 all, 1 this folder's, 2 those for subfolders and files, 3 both with the inherited and
+''' explicit exclusions).
+''' </summary>
+Public Enum InheritanceModeValues As Integer
+    ThisFolderAndSubfoldersandfiles = 0
+    ThisFolderOnly = 1
+    SubfoldersandfilesOnly = 2
+    ThisFolderSubfoldersandfiles = 3
+End Enum
+
+''' <summary>How a domain controller was looked up: in the domain or through a global catalog.</summary>
+Namespace DomainLookup
+    Public Enum DCSearchMode As Integer
+        Domain = 0
+        GlobalCatalog = 1
+    End Enum
+End Namespace
+
+''' <summary>Where a directory search for a user's domain starts: the domain or the whole forest.</summary>
+Namespace ADSearch
+    Public Module ADSearchModule
+        Public Enum SearchParent As Integer
+            Domain = 0
+            Forest = 1
+        End Enum
+    End Module
+End Namespace
+
+''' <summary>
+''' Back ends the report code of other versions names beside ADConnectionManager.BackEndDatabase's
+''' two (mGlob.backendDatabase: Access 0, SQL Server 1): SQL CE 3.5 and SQLite are not offered here,
+''' so their branches are never taken.
+''' </summary>
+Public Enum NTFSAuditor_BackEnd_Type As Integer
+    AccessDB = 0
+    SQLServer = 1
+    SQLCE35DB = 2
+    Sqlite = 3
+End Enum
+
+''' <summary>
+''' The base BuiltinReports.79.vb (a fragment of another version of the collector) gives the class;
+''' the collector uses nothing of it.
+''' </summary>
+Public Class Background
+End Class
+
+''' <summary>The name forms a directory account can be given in.</summary>
+Namespace ADDeclarations
+    Public Enum NameFormat As Integer
+        SamAccountName = 0
+        UserPrincipalName = 1
+        DistinguishedName = 2
+    End Enum
+End Namespace
+
 Friend Class ReportSyncObject
 End Class
 
