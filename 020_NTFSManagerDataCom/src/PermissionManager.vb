@@ -51,6 +51,7 @@ Partial Public Class PermissionManager
     ''' </summary>
     Private Const STYPE_DISKTREE As Integer = 0
     Private _permissionManagerInfo As NTFSSecurityManagementSuiteCommon.PermissionManagerinfo
+    Private _builtinReports As BuiltinReports = New BuiltinReports
     ''' <summary>
     ''' WithEvents lets methods in this class handle objProcessingDlg events through Handles
     ''' clauses.
