@@ -27,6 +27,7 @@ Public Class PermissionAnalyser
     Dim objNTFSPermissionManager As New PermissionManager
     Dim WithEvents objStatusUpdater As ProcessStatusUpdater = New ProcessStatusUpdater(False)
     Dim WithEvents objProcessingDlg As StatusDialogManager = New StatusDialogManager
+    Dim objReports As BuiltinReports = New BuiltinReports
     Dim m_SourceFolderName As String
     Dim m_SourceFolderOwner As String
     Dim m_PolicyName As String = String.Empty
