@@ -48,10 +48,10 @@ Partial Public Class DataHandler
                         Dim ArchiveQry, ArchiveDB As String
                         ArchiveQry = "Select * from [" & GroupName & "tblDomains]"
                         ArchiveDB = IIf(ADConnectionManager.BackEndDatabase = 0, DbName("DomainList"), SingleSQLDbName("DomainList"))
-                        ' If the group's domain table has no rows, SavingLocalComputer(True) runs
+                        ' If the group's domain table has no rows, DeleteDomain(True) runs
                         ' before any All row is expanded.
                         If Not mGlob.HasData(ArchiveQry, ArchiveDB) Then
-                            SavingLocalComputer(True)
+                            DeleteDomain(True)
                         End If
                     End If
                     While Not Serversrec.EOF
@@ -112,7 +112,7 @@ Partial Public Class DataHandler
                                 ' If no server is listed for this domain, SavingNoDomain runs
                                 ' before the server lookup.
                                 If Not mGlob.HasData(strSQL, db) Then
-                                    SavingNoDomain(strRlevel)
+                                    GenerateServerFiles(strRlevel)
                                 End If
 
                                 If Not OpenDBConnectionEx(Serversres, SingleSQLDbName("ServerList")) Then Exit Sub

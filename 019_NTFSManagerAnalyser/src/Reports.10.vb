@@ -19,7 +19,7 @@ Partial Public Class Reports
         domainList = Nothing
         groupList = Nothing
         groupTypes = Nothing
-        With yqOS1
+        With m_objDataHandler
             If clearExisting = True Then
                 If IsNothing(servers) = False And IsArray(servers) Then
                     For groupIndex = 0 To UBound(groups)
@@ -31,7 +31,7 @@ Partial Public Class Reports
                                         ' and the server name without backslashes. The status row
                                         ' keeps the source exactly as given and the full prefixed
                                         ' group in ReportName.
-                                        criteria = "DomainName = ' ' And GroupName = " & Quotes(Mid$(groups(groupIndex), 3)) & " And ServerName = " & Quotes(Replace$(servers(sourceIndex), "\", "")) & ex(reportId)
+                                        criteria = "DomainName = ' ' And GroupName = " & Quotes(Mid$(groups(groupIndex), 3)) & " And ServerName = " & Quotes(Replace$(servers(sourceIndex), "\", "")) & ReportIDFilter(reportId)
                                         Zap(Tables(tableIndex), .DbName("."), criteria)
                                         Zap("tblStatus", .DbName("."), "Src=" & Quotes(servers(sourceIndex)) & " And ReportName = " & Quotes(reportId & "-" & _
                                         groups(groupIndex)))
@@ -49,7 +49,7 @@ Partial Public Class Reports
                                     For tableIndex = 0 To UBound(Tables)
                                         ' Domain rows match on DomainName alone, so this clears
                                         ' them whatever server they came from.
-                                        criteria = "DomainName = " & Quotes(domains(sourceIndex)) & " And GroupName = " & Quotes(Mid$(groups(groupIndex), 3)) & ex(reportId)
+                                        criteria = "DomainName = " & Quotes(domains(sourceIndex)) & " And GroupName = " & Quotes(Mid$(groups(groupIndex), 3)) & ReportIDFilter(reportId)
                                         Zap(Tables(tableIndex), .DbName("."), criteria)
                                         Zap("tblStatus", .DbName("."), "Src=" & Quotes(domains(sourceIndex)) & " And ReportName = " & Quotes(reportId & "-" & _
                                         groups(groupIndex)))
@@ -65,7 +65,7 @@ Partial Public Class Reports
             domainCount = 0
             usersGroups = CreateObject("ARKRpt70.UsersGroups")
             usersGroups.WndHandle = windowHandle
-            usersGroups.ErrorLogFileName = yqOS1.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+            usersGroups.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
             usersGroups.DBFileName = .DbName(".")
             usersGroups.ReportID = reportId
             If IsNothing(servers) = False And IsArray(servers) Then
@@ -103,7 +103,7 @@ Partial Public Class Reports
                                 If Trim$(serverList(memberIndex)) <> "" Then
                                     ' An Access back end takes DbName, and any other back end
                                     ' takes SingleSQLDbName.
-                                    AddMember(serverList(memberIndex), groupReportName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), Nothing, Nothing)
+                                    SetStatus(serverList(memberIndex), groupReportName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), Nothing, Nothing)
                                 End If
                             Next memberIndex
                         End If
@@ -136,7 +136,7 @@ Partial Public Class Reports
                             groupReportName = reportId & "-" & groups(groupIndex)
                             For memberIndex = 0 To UBound(domainList)
                                 If Trim$(domainList(memberIndex)) <> "" Then
-                                    AddMember(domainList(memberIndex), groupReportName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), Nothing, Nothing)
+                                    SetStatus(domainList(memberIndex), groupReportName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), Nothing, Nothing)
                                 End If
                             Next memberIndex
                         End If

@@ -50,7 +50,7 @@ Partial Public Class Reports
                     statusName = reportTitle
                     ' SQL back end: the table name carries the Gstr_TableTimeStamp prefix, while
                     ' the Access path writes to plain tblstatus.
-                    conn.Execute("insert into [" & yqOS1.Gstr_TableTimeStamp & "tblstatus] ([Src], [ReportName], [ReportStatus],[ReportDate]) values('" & Replace(CStr(source), "'", "''") & "','" & Replace(statusName, "'", "''") & "','D','" & Replace(reportDate, "'", "''") & "')", , 128S)
+                    conn.Execute("insert into [" & m_objDataHandler.Gstr_TableTimeStamp & "tblstatus] ([Src], [ReportName], [ReportStatus],[ReportDate]) values('" & Replace(CStr(source), "'", "''") & "','" & Replace(statusName, "'", "''") & "','D','" & Replace(reportDate, "'", "''") & "')", , 128S)
                     CloseDBConnectionEx(conn)
                 End If
             End If
@@ -86,7 +86,7 @@ Partial Public Class Reports
         text = ""
         columnName = ""
         text = columns
-        handler = yqOS1
+        handler = m_objDataHandler
         reportId = Replace(handler.GStr_Tab, "Reports-", "")
         ' Only Report1, Report2, Report5 and Report6 fill criteria. For any other tab the array
         ' stays unset and UBound below raises an error.
@@ -128,7 +128,7 @@ Partial Public Class Reports
         text = columns
         Dim reportId As String
         Dim handler As DataHandler
-        handler = yqOS1
+        handler = m_objDataHandler
         reportId = Replace(handler.GStr_Tab, "Reports-", "")
         Select Case (reportId)
             Case "Report1", "Report2"
@@ -164,7 +164,7 @@ Partial Public Class Reports
         Dim criteria As String
         rs = CreateObject("ADODB.Recordset")
         conn = CreateObject("ADODB.Connection")
-        conn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & yqOS1.DbName("Reports"))
+        conn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & m_objDataHandler.DbName("Reports"))
         rs.Open("Select detail from tblReportConfig where detail <> null", conn, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
         criteria = " ("
         Do While Not rs.EOF
@@ -187,7 +187,7 @@ Partial Public Class Reports
     Public Function MergeColumn2() As Boolean
         Dim result As Boolean
         Dim handler As DataHandler
-        handler = yqOS1
+        handler = m_objDataHandler
         Select Case Replace(handler.GStr_Tab, "Reports-", "")
             Case "Report318", "Report114", "Report16", "Report17"
                 result = True
@@ -211,32 +211,32 @@ Partial Public Class Reports
     ''' For tabs not listed here, From is left as passed in.
     ''' </summary>
     Public Sub GetADFromQuery(ByRef From As String)
-        If String.Equals(Replace(yqOS1.GStr_Tab, "Reports-", ""), "Report2") Then
+        If String.Equals(Replace(m_objDataHandler.GStr_Tab, "Reports-", ""), "Report2") Then
             From = ""
             From = " From tblOSDetails,tblDomainMaster Where tblOSDetails.DomainName = tblDomainMaster.DomainName " & _
                     " And tblOSDetails.ServerName = tblDomainMaster.ServerName " & _
                     " And tblOSDetails.ServerName in " & _
                     " (Select detail1 from tblReportConfig Where detail1 <> null)"
-        ElseIf String.Equals(Replace(yqOS1.GStr_Tab, "Reports-", ""), "Report3") Then
+        ElseIf String.Equals(Replace(m_objDataHandler.GStr_Tab, "Reports-", ""), "Report3") Then
             From = ""
             ' The OSType like 'Error%' terms keep servers whose collection failed in the result.
             From = " From tblDomainMaster Where ServerName in " & _
                     "(Select detail1 from tblReportConfig where detail1 is not null)" & _
                     " And ( OSType in (select name from tblReportConfig where name is not null) or OSType like 'Error%')"
-        ElseIf String.Equals(Replace(yqOS1.GStr_Tab, "Reports-", ""), "Report5") Then
+        ElseIf String.Equals(Replace(m_objDataHandler.GStr_Tab, "Reports-", ""), "Report5") Then
             From = ""
             From = " From tblAppServers,tblDomainMaster Where tblAppServers.DomainName = tblDomainMaster.DomainName " & _
                     " And tblAppServers.ServerName = tblDomainMaster.ServerName " & _
                     " And ( OSType in (Select Name from tblReportConfig Where Name <> null) or OSType like 'Error%') And tblAppServers.ServerName in " & _
                     " (Select detail1 from tblReportConfig Where detail1 <> null)"
 
-        ElseIf String.Equals(Replace(yqOS1.GStr_Tab, "Reports-", ""), "Report6") Then
+        ElseIf String.Equals(Replace(m_objDataHandler.GStr_Tab, "Reports-", ""), "Report6") Then
             From = ""
             From = " From tblService,tblDomainMaster Where tblService.DomainName = tblDomainMaster.DomainName " & _
                     " And tblService.ServerName = tblDomainMaster.ServerName" & _
                     " And ( OSType in (Select Name from tblReportConfig Where Name <> null) or OSType like 'Error%') And tblService.ServerName in" & _
                     " (Select detail1 from tblReportConfig Where detail1 <> null)"
-        ElseIf String.Equals(Replace(yqOS1.GStr_Tab, "Reports-", ""), "Report7") Then
+        ElseIf String.Equals(Replace(m_objDataHandler.GStr_Tab, "Reports-", ""), "Report7") Then
             From = ""
             From = " From tblAudit,tblDomainMaster Where tblAudit.DomainName = tblDomainMaster.DomainName And" & _
                     " tblAudit.ServerName = tblDomainMaster.ServerName" & _
@@ -266,7 +266,7 @@ Partial Public Class Reports
                                 ' DomainName = ' ' selects rows collected per server, not per
                                 ' domain. Backslashes are stripped, so "\\srv01" matches "srv01".
                                 criteria = "DomainName = ' ' And ServerName = " & Quotes(Replace(varServers(serverIndex), "\", "")) _
-                                & GetShareCriteria(strReportID)
+                                & ReportIDFilter(strReportID)
                                 ZapSQLTable(Tables(tableIndex), NTFSSecurityManagementSuiteCommon.mGlob.NTFS_AUDITOR & "-" & My.Computer.Name, criteria)
                                 ' Status rows are matched on the unstripped value and on any
                                 ' report name beginning with strReportID. This runs once per
@@ -297,7 +297,7 @@ Partial Public Class Reports
                     For serverIndex = 0 To UBound(varServers)
                         If Trim(varServers(serverIndex)) <> "" Then
                             For tableIndex = 0 To UBound(Tables)
-                                criteria = "DomainName = " & Quotes(Replace(varServers(serverIndex), "\", "")) & GetShareCriteria(strReportID)
+                                criteria = "DomainName = " & Quotes(Replace(varServers(serverIndex), "\", "")) & ReportIDFilter(strReportID)
                                 ZapSQLTable(Tables(tableIndex), NTFSSecurityManagementSuiteCommon.mGlob.NTFS_AUDITOR & "-" & My.Computer.Name, criteria)
                                 ' Status rows here are removed from [BRtblStatus], not from
                                 ' tblStatus.
@@ -326,10 +326,10 @@ Partial Public Class Reports
                     For serverIndex = 0 To UBound(varServers)
                         If Trim(varServers(serverIndex)) <> "" Then
                             criteria = "DomainName = ' ' And ServerName = " & Quotes(Replace(varServers(serverIndex), "\", ""))
-                            ZapSQLTable("[" & yqOS1.Gstr_TableTimeStamp & "tblShare]", NTFSSecurityManagementSuiteCommon.mGlob.NTFS_AUDITOR & "-" & My.Computer.Name, criteria)
+                            ZapSQLTable("[" & m_objDataHandler.Gstr_TableTimeStamp & "tblShare]", NTFSSecurityManagementSuiteCommon.mGlob.NTFS_AUDITOR & "-" & My.Computer.Name, criteria)
                             ' Status rows are matched by the prefix "Report16" regardless of
                             ' strReportID, so any report ID that starts with Report16 is removed.
-                            ZapSQLTable("[" & yqOS1.Gstr_TableTimeStamp & "tblStatus]", NTFSSecurityManagementSuiteCommon.mGlob.NTFS_AUDITOR & "-" & My.Computer.Name, "Src=" & Quotes(varServers(serverIndex)) & " And ReportName Like " & Quotes("Report16" & "%"))
+                            ZapSQLTable("[" & m_objDataHandler.Gstr_TableTimeStamp & "tblStatus]", NTFSSecurityManagementSuiteCommon.mGlob.NTFS_AUDITOR & "-" & My.Computer.Name, "Src=" & Quotes(varServers(serverIndex)) & " And ReportName Like " & Quotes("Report16" & "%"))
                         End If
                     Next
                 End If
@@ -353,8 +353,8 @@ Partial Public Class Reports
                     For serverIndex = 0 To UBound(varServers)
                         If Trim(varServers(serverIndex)) <> "" Then
                             criteria = "DomainName = " & Quotes(Replace(varServers(serverIndex), "\", ""))
-                            ZapSQLTable("[" & yqOS1.Gstr_TableTimeStamp & "tblShare]", NTFSSecurityManagementSuiteCommon.mGlob.NTFS_AUDITOR & "-" & My.Computer.Name, criteria)
-                            ZapSQLTable("[" & yqOS1.Gstr_TableTimeStamp & "tblStatus]", NTFSSecurityManagementSuiteCommon.mGlob.NTFS_AUDITOR & "-" & My.Computer.Name, "Src=" & Quotes(varServers(serverIndex)) & " And ReportName Like " & Quotes("Report16" & "%"))
+                            ZapSQLTable("[" & m_objDataHandler.Gstr_TableTimeStamp & "tblShare]", NTFSSecurityManagementSuiteCommon.mGlob.NTFS_AUDITOR & "-" & My.Computer.Name, criteria)
+                            ZapSQLTable("[" & m_objDataHandler.Gstr_TableTimeStamp & "tblStatus]", NTFSSecurityManagementSuiteCommon.mGlob.NTFS_AUDITOR & "-" & My.Computer.Name, "Src=" & Quotes(varServers(serverIndex)) & " And ReportName Like " & Quotes("Report16" & "%"))
                         End If
                     Next
                 End If

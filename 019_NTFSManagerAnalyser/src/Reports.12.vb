@@ -28,7 +28,7 @@ Partial Public Class Reports
         RetVal = False
         ' This is fully qualified, so the type always comes from NTFSManagerDataCom whichever
         ' CONFIG import is active.
-        Dim BuiltinReports As New NTFSManagerDataCom.BuiltinReports
+        Dim BuiltinReports As New NTFSAuditorDataCom.BuiltinReports
         Dim strStatus As String = String.Empty
         Dim FSFolder As String = String.Empty
         Dim FSFolderArray() As Object = Nothing
@@ -44,7 +44,7 @@ Partial Public Class Reports
         Dim StatusString() As Object = Nothing
         Dim strTime As String
         Dim strEndTime As String
-        With yqOS1
+        With m_objDataHandler
             .GGrid.ColumnCount = 0
             TableNameFolderDef = .DbName("Enumerator")
             If IsBackend Then
@@ -180,7 +180,7 @@ Partial Public Class Reports
                         BuiltinReports.AppPath = CommonFunctions.GStr_AppPath
                         BuiltinReports.ReportId = StrReportName
                         BuiltinReports.ConnectionMGRObject = p10BaZ
-                        BuiltinReports.ErrorLogFileName = yqOS1.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                        BuiltinReports.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                         BuiltinReports.MainWindowHandle = PermissionsReportFolderNameWindowHandle
                         BuiltinReports.SelectedAceTypes = SelectedAceTypes
                         BuiltinReports.BasicPermissions = BasicPermissions
@@ -189,7 +189,7 @@ Partial Public Class Reports
                         BuiltinReports.ReportName = ReportName
                         BuiltinReports.IsSearchReport = Me.IsSearchReport
                         BuiltinReports.ExactPermissions = ExactPermissions
-                        BuiltinReports.TimeStampName = yqOS1.Gstr_TableTimeStamp
+                        BuiltinReports.TimeStampName = m_objDataHandler.Gstr_TableTimeStamp
                         BuiltinReports.InheritanceMode = InheritanceMode
                         BuiltinReports.IsBasic = IsBasic
                         BuiltinReports.SearchStartStringlist = SearchStartStringlist
@@ -237,11 +237,11 @@ Partial Public Class Reports
                     Else
                         ' A fresh instance is created here, so only the base fields and display
                         ' fields set below apply. No search criteria are passed for files.
-                        BuiltinReports = New NTFSManagerDataCom.BuiltinReports
+                        BuiltinReports = New NTFSAuditorDataCom.BuiltinReports
                         BuiltinReports.AppPath = CommonFunctions.GStr_AppPath
                         BuiltinReports.ReportId = StrReportName
                         BuiltinReports.ConnectionMGRObject = p10BaZ
-                        BuiltinReports.ErrorLogFileName = yqOS1.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                        BuiltinReports.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                         BuiltinReports.MainWindowHandle = PermissionsReportFolderNameWindowHandle
                         If IsBuiltinReport <> 0 Then
                             BuiltinReports.IsInteractive = "Y"

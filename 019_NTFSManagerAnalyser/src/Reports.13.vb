@@ -37,7 +37,7 @@ Partial Public Class Reports
         strStatus = String.Empty
         strDomainName = String.Empty
         varSharedFolderStartYear = Nothing
-        With GDataHandler
+        With m_objDataHandler
             .GGrid.ColumnCount = 0
             strDBName = .DbName("Enumerator")
             If Not IsNothing(varSharedFolders) And (IsArray(varSharedFolders)) Then
@@ -74,7 +74,7 @@ Partial Public Class Reports
                 ' wrong name raises an error that goes to ErrorHandler.
                 objResources = CreateObject("NTFSSecAuditorRPT.Resources")
                 objResources.WndHandle = WndHandle
-                objResources.ErrorLogFileName = GDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                objResources.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                 objResources.DBFileName = .DbName(".")
                 objResources.ReportID = strReportID
                 objResources.ReportStatusWndHandle = PermissionsReportStatusWindowHandle
@@ -90,9 +90,9 @@ Partial Public Class Reports
                         objSharedFolder.AppPath = GCommon.GStr_AppPath
                         objSharedFolder.ReportId = strReportID
                         objSharedFolder.ConnectionMGRObject = objConnectionManager
-                        objSharedFolder.ErrorLogFileName = GDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                        objSharedFolder.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                         objSharedFolder.MainWindowHandle = PermissionsReportFolderNameWindowHandle
-                        objSharedFolder.TimeStampName = GDataHandler.Gstr_TableTimeStamp
+                        objSharedFolder.TimeStampName = m_objDataHandler.Gstr_TableTimeStamp
                         objSharedFolder.IncludeMembership = IncludeMembership
                         objSharedFolder.IncludeSID = IncludeSID
                         objSharedFolder.ValidatorInfo = ValidatorInfo
@@ -117,9 +117,9 @@ Partial Public Class Reports
                     objSharedFolder.AppPath = GCommon.GStr_AppPath
                     objSharedFolder.ReportId = strReportID
                     objSharedFolder.ConnectionMGRObject = objConnectionManager
-                    objSharedFolder.ErrorLogFileName = GDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                    objSharedFolder.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                     objSharedFolder.MainWindowHandle = PermissionsReportFolderNameWindowHandle
-                    objSharedFolder.TimeStampName = GDataHandler.Gstr_TableTimeStamp
+                    objSharedFolder.TimeStampName = m_objDataHandler.Gstr_TableTimeStamp
                     objSharedFolder.IncludeMembership = IncludeMembership
                     objSharedFolder.IncludeSID = IncludeSID
                     objSharedFolder.ValidatorInfo = ValidatorInfo
@@ -193,7 +193,7 @@ ErrorHandler:
         objSharedFolderAudit = New BuiltinReports
         strStatus = String.Empty
         DomainName = Nothing
-        With GDataHandler
+        With m_objDataHandler
             .GGrid.ColumnCount = 0
             strDBName = .DbName("Enumerator")
 
@@ -310,11 +310,11 @@ ErrorHandler:
                     objSharedFolderAudit.AppPath = GCommon.GStr_AppPath
                     objSharedFolderAudit.ReportId = strReportID
                     objSharedFolderAudit.ConnectionMGRObject = objConnectionManager
-                    objSharedFolderAudit.ErrorLogFileName = GDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                    objSharedFolderAudit.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                     objSharedFolderAudit.MainWindowHandle = PermissionsReportFolderNameWindowHandle
                     objSharedFolderAudit.ReportName = ReportName
                     objSharedFolderAudit.IsSearchReport = IsSearchReport
-                    objSharedFolderAudit.TimeStampName = GDataHandler.Gstr_TableTimeStamp
+                    objSharedFolderAudit.TimeStampName = m_objDataHandler.Gstr_TableTimeStamp
 
                     ' IncludeFiles selects the file search; otherwise only folders are searched.
                     If AuditReportInfoSelection.IncludeFiles = False Then

@@ -34,7 +34,7 @@ Partial Public Class Reports
                                     mGlob.Quotes(folderPath) & " AND [ReportID] = " & mGlob.Quotes(reportId)
                 End If
 
-                If mGlob.OpenRecordSet(Gobj_Recordset, Gstr_Filter, Gobj_Connection, jet.OpenTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseServer) Then
+                If mGlob.OpenRecordSet(Gobj_Recordset, Gstr_Filter, Gobj_Connection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseServer) Then
                     ' Only the first matching row is read; duplicate rows are ignored.
                     If Not Gobj_Recordset.EOF Then
                         ' A Null field or a Sub-Folder Levels value outside the Short range raises
@@ -56,10 +56,10 @@ Partial Public Class Reports
                 If IsSearchReport Then
                     ' The server table name is the table prefix, task name and timestamp followed
                     ' by tblFolderLevelsBR, all inside one pair of brackets.
-                    Gstr_Filter = "SELECT * FROM " & "[" & ADConnectionManager.GetSQLTablesName() & yqOS1.Gstr_TableTaskName & yqOS1.Gstr_TableTimeStamp & "tblFolderLevelsBR]" & "  WHERE [Folder Path] = " & _
+                    Gstr_Filter = "SELECT * FROM " & "[" & ADConnectionManager.GetSQLTablesName() & m_objDataHandler.Gstr_TableTaskName & m_objDataHandler.Gstr_TableTimeStamp & "tblFolderLevelsBR]" & "  WHERE [Folder Path] = " & _
                         mGlob.Quotes(folderPath) & " AND [TaskName] = " & mGlob.Quotes(reportId)
                 Else
-                    Gstr_Filter = "SELECT * FROM " & "[" & ADConnectionManager.GetSQLTablesName() & yqOS1.Gstr_TableTaskName & yqOS1.Gstr_TableTimeStamp & "tblFolderLevelsBR]" & "  WHERE [Folder Path] = " & _
+                    Gstr_Filter = "SELECT * FROM " & "[" & ADConnectionManager.GetSQLTablesName() & m_objDataHandler.Gstr_TableTaskName & m_objDataHandler.Gstr_TableTimeStamp & "tblFolderLevelsBR]" & "  WHERE [Folder Path] = " & _
                         mGlob.Quotes(folderPath) & " AND [ReportID] = " & mGlob.Quotes(reportId)
                 End If
 

@@ -22,7 +22,7 @@ Partial Public Class Reports
             Dim Criteria2 As String = ""
             ' Replace strips "Reports-" wherever it occurs, so "Reports-Report4" and "Report4"
             ' both select the same case; any other name leaves the caption empty.
-            Select Case VB.Replace(yqOS1.GStr_Tab, "Reports-", "")
+            Select Case VB.Replace(m_objDataHandler.GStr_Tab, "Reports-", "")
                 Case "Report4"
                     Criteria2 = "Domain Controller type:"
                 Case "Report5"
@@ -53,7 +53,7 @@ Partial Public Class Reports
     Public ReadOnly Property GetCriteria1Caption() As String
         Get
             Dim retVal As String
-            Select Case VB.Replace(yqOS1.GStr_Tab, "Reports-", "")
+            Select Case VB.Replace(m_objDataHandler.GStr_Tab, "Reports-", "")
                 Case "Report1"
                     retVal = "Trusted/Trusting Domains:"
                 Case "Report2"
@@ -101,7 +101,7 @@ Partial Public Class Reports
         Get
             ' Stays Nothing for any tab not listed below, so no list is built for those reports.
             Dim retVal() As String = Nothing
-            Select Case VB.Replace(yqOS1.GStr_Tab, "Reports-", "")
+            Select Case VB.Replace(m_objDataHandler.GStr_Tab, "Reports-", "")
                 Case "Report1"
                     ' ReDim takes the upper bound, not the count: ReDim retVal(1) gives two
                     ' entries, indexes 0 and 1, and ReDim retVal(8) gives nine.
@@ -210,7 +210,7 @@ Partial Public Class Reports
     Public ReadOnly Property GetCriteria2() As String()
         Get
             Dim retVal() As String = Nothing
-            Select Case VB.Replace(yqOS1.GStr_Tab, "Reports-", "")
+            Select Case VB.Replace(m_objDataHandler.GStr_Tab, "Reports-", "")
                 Case "Report4"
                     ReDim retVal(1)
                     retVal(0) = "Primary Domain Controller"
@@ -281,7 +281,7 @@ Partial Public Class Reports
     Public ReadOnly Property Fields() As String
         Get
             Dim Str As String
-            With yqOS1
+            With m_objDataHandler
                 Select Case VB.Replace(.GStr_Tab, "Reports-", "")
                     Case "Report16"
                         ' Access and SQL Server need different syntax to join domain and server
@@ -304,7 +304,7 @@ Partial Public Class Reports
                             ' named by Gstr_TableTimeStamp followed by tblShare. For example, with
                             ' NTFS_AUDITOR = "A", machine "PC1" and timestamp "T", the result is
                             ' [A-PC1].dbo.[TtblShare].[DomainName].
-                            Str = " (Select Case when ([" + NTFS_AUDITOR + "-" & My.Computer.Name & "].dbo.[" & yqOS1.Gstr_TableTimeStamp & "tblShare].[DomainName]='') THEN [" & NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & yqOS1.Gstr_TableTimeStamp & "tblShare].[ServerName] else [" & NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & yqOS1.Gstr_TableTimeStamp & "tblShare].[DomainName] + '\'+ [" & NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & yqOS1.Gstr_TableTimeStamp & "tblShare].[ServerName] END )as [Domain/Server], [ShareName],[Path], [UserName], [Security], [MaximumUses], [Comment]"
+                            Str = " (Select Case when ([" + NTFS_AUDITOR + "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblShare].[DomainName]='') THEN [" & NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblShare].[ServerName] else [" & NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblShare].[DomainName] + '\'+ [" & NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblShare].[ServerName] END )as [Domain/Server], [ShareName],[Path], [UserName], [Security], [MaximumUses], [Comment]"
                         End If
 
                     ' Four variants cover the membership and SID options. [SID] follows the owner,

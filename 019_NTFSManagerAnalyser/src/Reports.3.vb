@@ -31,7 +31,7 @@ Partial Public Class Reports
         Dim rpName As String = ""
 
         ADStr = ""
-        With DBHandler
+        With m_objDataHandler
         ' The case key is the tab name without its "Reports-" prefix; for example,
         ' "Reports-Report16" becomes "Report16".
         Select Case Replace(.GStr_Tab, "Reports-", "")

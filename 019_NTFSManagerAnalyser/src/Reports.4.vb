@@ -14,7 +14,7 @@ Partial Public Class Reports
          OrderBy = Nothing
 
          Dim sTable As String
-         With yqOS1
+         With m_objDataHandler
              ' Report IDs are compared without the "Reports-" prefix, so a tab value of
              ' "Reports-Report212" selects Case "Report212". A value without the prefix is
              ' compared as it stands.
@@ -23,7 +23,7 @@ Partial Public Class Reports
          Select Case sTable
             Case "Report212"
                 ' Each clause starts with a space because Query appends it directly after
-                ' fZ(sTable) and GroupBy.
+                ' SelectClause(sTable) and GroupBy.
                 OrderBy = " ORDER BY [SNo], [Folder/File Type] DESC"
             Case "Report223"
                 OrderBy = " ORDER BY  [User Name], [SNo], [Folder/File Type] DESC"
@@ -52,7 +52,7 @@ Partial Public Class Reports
    Public ReadOnly Property GroupBy() As String
       Get
          Dim sTable As String
-         With yqOS1
+         With m_objDataHandler
              sTable = Replace(.GStr_Tab, "Reports-", "")
          End With
          Select Case sTable
@@ -75,7 +75,7 @@ Partial Public Class Reports
 
          sTable = ev
          ' GroupBy must stay ahead of OrderBy, since SQL accepts GROUP BY only before ORDER BY.
-         Query = "Select  " & Fields & fZ(sTable) & GroupBy & OrderBy
+         Query = "Select  " & Fields & SelectClause(sTable) & GroupBy & OrderBy
       End Get
    End Property
 
@@ -87,7 +87,7 @@ Partial Public Class Reports
 
          sTable = ev
          ' This is the same text as Query without the GroupBy and OrderBy clauses.
-         QueryWithoutOrder = "Select  " & Fields & fZ(sTable)
+         QueryWithoutOrder = "Select  " & Fields & SelectClause(sTable)
       End Get
    End Property
 
@@ -101,7 +101,7 @@ Partial Public Class Reports
       Get
          Dim strTables() As String = Nothing
          Dim sTable As String
-         With yqOS1
+         With m_objDataHandler
              sTable = Replace(.GStr_Tab, "Reports-", "")
          End With
          Select Case sTable
@@ -111,22 +111,22 @@ Partial Public Class Reports
                 ' brackets. With a prefix P, this reads "[PtblShare]". Other back ends use the
                 ' bare name.
                 If ADConnectionManager.BackEndDatabase = 1 Then
-                    strTables(0) = "[" & yqOS1.Gstr_TableTimeStamp & "tblShare]"
+                    strTables(0) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblShare]"
                 Else
                     strTables(0) = "[tblShare]"
                 End If
             Case "Report17"
                 ReDim strTables(0)
                 If ADConnectionManager.BackEndDatabase = 1 Then
-                    strTables(0) = "[" & yqOS1.Gstr_TableTimeStamp & "tblShareSecurity]"
+                    strTables(0) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblShareSecurity]"
                 Else
                     strTables(0) = "[tblShareSecurity]"
                 End If
             Case "Report222"
                 ReDim strTables(1)
                 If ADConnectionManager.BackEndDatabase = 1 Then
-                    strTables(0) = "[" & yqOS1.Gstr_TableTimeStamp & "tblUserGroups-Folders]"
-                    strTables(1) = "[" & yqOS1.Gstr_TableTimeStamp & "tblUserGroups-FolderSecurity]"
+                    strTables(0) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-Folders]"
+                    strTables(1) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-FolderSecurity]"
                 Else
                     strTables(0) = "[tblUserGroups-Folders]"
                     strTables(1) = "[tblUserGroups-FolderSecurity]"
@@ -134,8 +134,8 @@ Partial Public Class Reports
             Case "Report211"
                 ReDim strTables(1)
                 If ADConnectionManager.BackEndDatabase = 1 Then
-                    strTables(0) = "[" & yqOS1.Gstr_TableTimeStamp & "tblFolders-UserGroups]"
-                    strTables(1) = "[" & yqOS1.Gstr_TableTimeStamp & "tblFolders-UserGroups-FolderSecurity]"
+                    strTables(0) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups]"
+                    strTables(1) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups-FolderSecurity]"
                 Else
                     strTables(0) = "[tblFolders-UserGroups]"
                     strTables(1) = "[tblFolders-UserGroups-FolderSecurity]"
@@ -143,8 +143,8 @@ Partial Public Class Reports
             Case "Report223"
                 ReDim strTables(1)
                 If ADConnectionManager.BackEndDatabase = 1 Then
-                    strTables(0) = "[" & yqOS1.Gstr_TableTimeStamp & "tblUserGroups-Files]"
-                    strTables(1) = "[" & yqOS1.Gstr_TableTimeStamp & "tblUserGroups-FileSecurity]"
+                    strTables(0) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-Files]"
+                    strTables(1) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-FileSecurity]"
                 Else
                     strTables(0) = "[tblUserGroups-Files]"
                     strTables(1) = "[tblUserGroups-FileSecurity]"
@@ -152,8 +152,8 @@ Partial Public Class Reports
             Case "Report212"
                 ReDim strTables(1)
                 If ADConnectionManager.BackEndDatabase = 1 Then
-                    strTables(0) = "[" & yqOS1.Gstr_TableTimeStamp & "tblFiles-UserGroups]"
-                    strTables(1) = "[" & yqOS1.Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity]"
+                    strTables(0) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups]"
+                    strTables(1) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity]"
                 Else
                     strTables(0) = "[tblFiles-UserGroups]"
                     strTables(1) = "[tblFiles-UserGroups-FileSecurity]"
@@ -161,8 +161,8 @@ Partial Public Class Reports
             Case "Report213"
                 ReDim strTables(1)
                 If ADConnectionManager.BackEndDatabase = 1 Then
-                    strTables(0) = "[" & yqOS1.Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions]"
-                    strTables(1) = "[" & yqOS1.Gstr_TableTimeStamp & "tblFolders-User-FolderPermissionsSecurity]"
+                    strTables(0) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions]"
+                    strTables(1) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-FolderPermissionsSecurity]"
                 Else
                     strTables(0) = "[tblFolders-Users-FolderPermissions]"
                     strTables(1) = "[tblFolders-User-FolderPermissionsSecurity]"
@@ -170,8 +170,8 @@ Partial Public Class Reports
             Case "Report214"
                 ReDim strTables(1)
                 If ADConnectionManager.BackEndDatabase = 1 Then
-                    strTables(0) = "[" & yqOS1.Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions]"
-                    strTables(1) = "[" & yqOS1.Gstr_TableTimeStamp & "tblFolders-User-EffectivePermissionsSecurity]"
+                    strTables(0) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions]"
+                    strTables(1) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-EffectivePermissionsSecurity]"
                 Else
                     strTables(0) = "[tblFolders-Users-EffectivePermissions]"
                     strTables(1) = "[tblFolders-User-EffectivePermissionsSecurity]"
@@ -179,8 +179,8 @@ Partial Public Class Reports
             Case "Report224"
                 ReDim strTables(1)
                 If ADConnectionManager.BackEndDatabase = 1 Then
-                    strTables(0) = "[" & yqOS1.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions]"
-                    strTables(1) = "[" & yqOS1.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissionsSecurity]"
+                    strTables(0) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions]"
+                    strTables(1) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissionsSecurity]"
                 Else
                     strTables(0) = "[tblFolders-Specific-EffectivePermissions]"
                     strTables(1) = "[tblFolders-Specific-EffectivePermissionsSecurity]"
@@ -188,8 +188,8 @@ Partial Public Class Reports
             Case "Report215"
                 ReDim strTables(1)
                 If ADConnectionManager.BackEndDatabase = 1 Then
-                    strTables(0) = "[" & yqOS1.Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions]"
-                    strTables(1) = "[" & yqOS1.Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity]"
+                    strTables(0) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions]"
+                    strTables(1) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity]"
                 Else
                     strTables(0) = "[tblFiles-Users-EffectivePermissions]"
                     strTables(1) = "[tblFiles-User-EffectivePermissionsSecurity]"
@@ -197,8 +197,8 @@ Partial Public Class Reports
             Case "Report225"
                 ReDim strTables(1)
                 If ADConnectionManager.BackEndDatabase = 1 Then
-                    strTables(0) = "[" & yqOS1.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions]"
-                    strTables(1) = "[" & yqOS1.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity]"
+                    strTables(0) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions]"
+                    strTables(1) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity]"
                 Else
                     strTables(0) = "[tblFiles-Specific-EffectivePermissions]"
                     strTables(1) = "[tblFiles-Specific-EffectivePermissionsSecurity]"
@@ -237,7 +237,7 @@ Partial Public Class Reports
       Get
          Dim sTable, strTab As String
          Dim strOpHeader() As String
-         With yqOS1
+         With m_objDataHandler
              sTable = Replace(.GStr_Tab, "Reports-", "")
          End With
 
@@ -246,7 +246,7 @@ Partial Public Class Reports
                 strTab = Chr(9) & "Domain Name" & Chr(9) & "Domain Name(T)"
                 ' Report1 has no optional columns, so Nothing goes in place of the optional header
                 ' array.
-                GetGridHeader = Me.fe(strTab, Nothing)
+                GetGridHeader = Me.AppendCriteriaTabbed(strTab, Nothing)
             Case "Report2"
                 ReDim strOpHeader(3)
                 strOpHeader(0) = "OS Type"
@@ -254,7 +254,7 @@ Partial Public Class Reports
                 strOpHeader(2) = "Service Pack"
                 strOpHeader(3) = "Build Number"
                 strTab = Chr(9) & "Domain" & Chr(9) & "Server Name"
-                GetGridHeader = Me.fe(strTab, strOpHeader)
+                GetGridHeader = Me.AppendCriteriaTabbed(strTab, strOpHeader)
                 strOpHeader = Nothing
             Case "Report3"
                 strTab = Chr(9) & "Domain" & Chr(9) & "Server Name" & Chr(9) & "OS Type"
@@ -268,7 +268,7 @@ Partial Public Class Reports
                 strOpHeader(1) = "Exchange Server"
                 strOpHeader(2) = "SQL Server"
                 strTab = Chr(9) & "Domain" & Chr(9) & "Server Name" & Chr(9) & "OS Type"
-                GetGridHeader = Me.fe(strTab, strOpHeader)
+                GetGridHeader = Me.AppendCriteriaTabbed(strTab, strOpHeader)
                 strOpHeader = Nothing
             Case "Report6"
                 ReDim strOpHeader(2)
@@ -276,7 +276,7 @@ Partial Public Class Reports
                 strOpHeader(1) = "TELNET Service"
                 strOpHeader(2) = "FTP Service"
                 strTab = Chr(9) & "Domain" & Chr(9) & "Server Name" & Chr(9) & "OS Type"
-                GetGridHeader = Me.fe(strTab, strOpHeader)
+                GetGridHeader = Me.AppendCriteriaTabbed(strTab, strOpHeader)
                 strOpHeader = Nothing
             Case "Report7"
                 strTab = Chr(9) & "Domain" & Chr(9) & "Server Name" & Chr(9) & "OS Type" & Chr(9) & "Audit Enabled"
@@ -359,7 +359,7 @@ Partial Public Class Reports
 
       Select Case strReportID
          Case "Report8", "Report9", "Report10", "Report11", "Report12", "Report13", "Report114", "Report15"
-            strP = " And ReportID = " & b.j.Quotes(strReportID)
+            strP = " And ReportID = " & mGlob.Quotes(strReportID)
       End Select
       ReportIDFilter = strP
    End Function

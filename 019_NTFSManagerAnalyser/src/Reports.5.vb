@@ -26,7 +26,7 @@ Partial Public Class Reports
         Dim varDomain() As Object = Nothing
         Dim varServer() As Object = Nothing
         Dim varReportData() As Object = Nothing
-        With yqOS1
+        With m_objDataHandler
             .GGrid.ColumnCount = 0
             ReportSrcServer = 0
             i = 0
@@ -34,7 +34,7 @@ Partial Public Class Reports
             If StrComp(strReportID, "Report114") <> 0 Then
                 If ABForced = True Then
 
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSManagerAnalyser.Common.DataBaseType.mdb Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                         'BackEndDatabase : 0 = Access/Mdb 
                         If Not IsNothing(varServers) And IsArray(varServers) Then
@@ -50,7 +50,7 @@ Partial Public Class Reports
                                     If varServersff.StartsWith("\\") Then
                                         varServersff = varServersff.Replace("\\", "").Trim
                                     End If
-                                    DomainFilter = "DomainName = ' ' And ServerName = " & mGlob.Quotes(Replace(varServersff, "\", "")) & FilterData(strReportID)
+                                    DomainFilter = "DomainName = ' ' And ServerName = " & mGlob.Quotes(Replace(varServersff, "\", "")) & ReportIDFilter(strReportID)
                                     mGlob.Zap(Tables(i), .DbName("."), DomainFilter)
                                     ' Status rows match the server string as passed, backslashes
                                     ' included. The trailing % also catches IDs that share the
@@ -60,7 +60,7 @@ Partial Public Class Reports
 Label1:
                             Next
                         End If
-                    ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSManagerAnalyser.Common.DataBaseType.sqlServer Then
+                    ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                         'BackEndDatabase : 1 = SQL Server
                         If Not IsNothing(varServers) And IsArray(varServers) Then
@@ -72,7 +72,7 @@ Label1:
                                     If RepSrc.StartsWith("\\") Then
                                         RepSrc = RepSrc.Replace("\\", "").Trim
                                     End If
-                                    DomainFilter = "DomainName = ' ' And ServerName = " & mGlob.Quotes(Replace(RepSrc, "\", "")) & FilterData(strReportID)
+                                    DomainFilter = "DomainName = ' ' And ServerName = " & mGlob.Quotes(Replace(RepSrc, "\", "")) & ReportIDFilter(strReportID)
                                     ' Each computer has its own database, named NTFS_AUDITOR plus
                                     ' "-" plus the machine name.
                                     mGlob.ZapSQLTable(Tables(i), NTFSSecurityManagementSuiteCommon.mGlob.NTFS_AUDITOR & "-" & My.Computer.Name, DomainFilter)

@@ -22,7 +22,7 @@ Partial Public Class Reports
         Dim ServerCount As Long
         Dim ServerName As String
 
-        Dim objDBHandler As DataHandler = GetDataHandler
+        Dim objDBHandler As DataHandler = m_objDataHandler
 
         objDBHandler.GGrid.ColumnCount = 0
         nSrv = 0
@@ -57,7 +57,7 @@ Partial Public Class Reports
                                         mHostName = mHostName.Replace("\\", "").Trim()
                                     End If
 
-                                    strCls = "DomainName = ' ' And ServerName = " & Quotes(Replace(mHostName, "\", "", 1)) & ReportQuery(strReportID)
+                                    strCls = "DomainName = ' ' And ServerName = " & Quotes(Replace(mHostName, "\", "", 1)) & ReportIDFilter(strReportID)
                                     Zap(Tables(Domains), objDBHandler.DbName("."), strCls)
                                     Zap("tblStatus", objDBHandler.DbName("."), "Src=" & Quotes(varServers(o)) & " And ReportName Like " & Quotes(strReportID & "%"))
                                 Next
@@ -77,7 +77,7 @@ Partial Public Class Reports
                                         mHostName = mHostName.Replace("\\", "").Trim()
                                     End If
 
-                                    strCls = "DomainName = ' ' And ServerName = " & Quotes(Replace(mHostName, "\", "", 1)) & ReportQuery(strReportID)
+                                    strCls = "DomainName = ' ' And ServerName = " & Quotes(Replace(mHostName, "\", "", 1)) & ReportIDFilter(strReportID)
                                     ZapSQLTable(Tables(Domains), mGlob.NTFS_AUDITOR & "-" & My.Computer.Name, strCls)
                                     ZapSQLTable("[BRtblStatus]", mGlob.NTFS_AUDITOR & "-" & My.Computer.Name, "Src=" & Quotes(varServers(o)) & " And ReportName Like " & Quotes(strReportID & "%"))
                                 Next
@@ -167,14 +167,14 @@ Partial Public Class Reports
             Case "Report1"
                 mHDb = CreateObject("NTFSSecAuditorRPT.ARKStandardReports")
                 mHDb.WndHandle = WndHandle
-                mHDb.ErrorLogFileName = GetDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                mHDb.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                 mHDb.DBFileName = objDBHandler.DbName(".")
                 If Not IsNothing(varDomains) And IsArray(varDomains) Then mHDb.GetTrustDetails(strDomains)
                 mHDb = Nothing
             Case "Report2"
                 mHDb = CreateObject("NTFSSecAuditorRPT.ARKStandardReports")
                 mHDb.WndHandle = WndHandle
-                mHDb.ErrorLogFileName = GetDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                mHDb.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                 mHDb.DBFileName = objDBHandler.DbName(".")
                 If EnumMode = 1 Then
                     If Not IsNothing(varServers) And IsArray(varServers) Then
@@ -186,7 +186,7 @@ Partial Public Class Reports
             Case "Report3"
                 mHDb = CreateObject("NTFSSecAuditorRPT.ARKStandardReports")
                 mHDb.WndHandle = WndHandle
-                mHDb.ErrorLogFileName = GetDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                mHDb.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                 mHDb.DBFileName = objDBHandler.DbName(".")
                 If EnumMode = 1 Then
                     If Not IsNothing(varServers) And IsArray(varServers) Then
@@ -198,14 +198,14 @@ Partial Public Class Reports
             Case "Report4"
                 mHDb = CreateObject("NTFSSecAuditorRPT.ARKStandardReports")
                 mHDb.WndHandle = WndHandle
-                mHDb.ErrorLogFileName = GetDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                mHDb.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                 mHDb.DBFileName = objDBHandler.DbName(".")
                 If Not IsNothing(varDomains) And IsArray(varDomains) Then mHDb.GetDomainInfo(strDomains)
                 mHDb = Nothing
             Case "Report5"
                 mHDb = CreateObject("NTFSSecAuditorRPT.ARKStandardReports")
                 mHDb.WndHandle = WndHandle
-                mHDb.ErrorLogFileName = GetDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                mHDb.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                 mHDb.DBFileName = objDBHandler.DbName(".")
                 If EnumMode = 1 Then
                     If Not IsNothing(varServers) And IsArray(varServers) Then
@@ -217,7 +217,7 @@ Partial Public Class Reports
             Case "Report6"
                 mHDb = CreateObject("NTFSSecAuditorRPT.ARKStandardReports")
                 mHDb.WndHandle = WndHandle
-                mHDb.ErrorLogFileName = GetDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                mHDb.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                 mHDb.DBFileName = objDBHandler.DbName(".")
                 If EnumMode = 1 Then
                     If Not IsNothing(varServers) And IsArray(varServers) Then
@@ -229,7 +229,7 @@ Partial Public Class Reports
             Case "Report7"
                 mHDb = CreateObject("NTFSSecAuditorRPT.ARKStandardReports")
                 mHDb.WndHandle = WndHandle
-                mHDb.ErrorLogFileName = GetDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                mHDb.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                 mHDb.DBFileName = objDBHandler.DbName(".")
                 If EnumMode = 1 Then
                     If Not IsNothing(varServers) And IsArray(varServers) Then
@@ -241,7 +241,7 @@ Partial Public Class Reports
             Case "Report8"
                 mHDb = CreateObject("ARKRpt70.UsersGroups")
                 mHDb.WndHandle = WndHandle
-                mHDb.ErrorLogFileName = GetDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                mHDb.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                 mHDb.DBFileName = objDBHandler.DbName(".")
                 mHDb.ReportID = strReportID
                 If Not IsNothing(varServers) And IsArray(varServers) Then
@@ -256,7 +256,7 @@ Partial Public Class Reports
             Case "Report9", "Report11", "Report12"
                 mHDb = CreateObject("ARKRpt70.UsersGroups")
                 mHDb.WndHandle = WndHandle
-                mHDb.ErrorLogFileName = GetDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                mHDb.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                 mHDb.DBFileName = objDBHandler.DbName(".")
                 mHDb.ReportID = strReportID
                 If Not IsNothing(varServers) And IsArray(varServers) Then Call mHDb.GetServerUsers(status, False)
@@ -265,7 +265,7 @@ Partial Public Class Reports
             Case "Report13"
                 mHDb = CreateObject("ARKRpt70.UsersGroups")
                 mHDb.WndHandle = WndHandle
-                mHDb.ErrorLogFileName = GetDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                mHDb.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                 mHDb.DBFileName = objDBHandler.DbName(".")
                 mHDb.ReportID = strReportID
                 If Not IsNothing(varServers) And IsArray(varServers) Then Call mHDb.GetPasswordSettings(status, False)
@@ -274,7 +274,7 @@ Partial Public Class Reports
             Case "Report10"
                 mHDb = CreateObject("ARKRpt70.UsersGroups")
                 mHDb.WndHandle = WndHandle
-                mHDb.ErrorLogFileName = GetDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                mHDb.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                 mHDb.DBFileName = objDBHandler.DbName(".")
                 mHDb.ReportID = strReportID
                 If Not IsNothing(varServers) And IsArray(varServers) Then Call mHDb.GetServerGroups(status, False)
@@ -283,7 +283,7 @@ Partial Public Class Reports
             Case "Report15"
                 mHDb = CreateObject("ARKRpt70.UsersGroups")
                 mHDb.WndHandle = WndHandle
-                mHDb.ErrorLogFileName = GetDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                mHDb.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                 mHDb.DBFileName = objDBHandler.DbName(".")
                 mHDb.ReportID = strReportID
                 If Not IsNothing(varServers) And IsArray(varServers) Then Call mHDb.GetSplLogonUsers(status, False)
@@ -292,7 +292,7 @@ Partial Public Class Reports
             Case "Report301"
                 mHDb = CreateObject("ARKRpt70.UsersGroups")
                 mHDb.WndHandle = WndHandle
-                mHDb.ErrorLogFileName = GetDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                mHDb.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                 mHDb.DBFileName = objDBHandler.DbName(".")
                 mHDb.ReportID = strReportID
                 If Not IsNothing(varServers) And IsArray(varServers) Then Call mHDb.GetLoggedOnUsers(status, False)
@@ -301,7 +301,7 @@ Partial Public Class Reports
             Case "Report302"
                 mHDb = CreateObject("NTFSSecAuditorRPT.Resources")
                 mHDb.WndHandle = WndHandle
-                mHDb.ErrorLogFileName = GetDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                mHDb.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                 mHDb.DBFileName = objDBHandler.DbName(".")
                 If Not IsNothing(varServers) And IsArray(varServers) Then Call mHDb.GetPrinters(status, False)
                 If Not IsNothing(varDomains) And IsArray(varDomains) Then Call mHDb.GetPrinters(strDomains, True)
@@ -309,7 +309,7 @@ Partial Public Class Reports
             Case "Report303"
                 mHDb = CreateObject("NTFSSecAuditorRPT.Resources")
                 mHDb.WndHandle = WndHandle
-                mHDb.ErrorLogFileName = GetDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                mHDb.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                 mHDb.DBFileName = objDBHandler.DbName(".")
                 If Not IsNothing(varServers) And IsArray(varServers) Then Call mHDb.GetDrives(status, False)
                 If Not IsNothing(varDomains) And IsArray(varDomains) Then Call mHDb.GetDrives(strDomains, True)
@@ -317,7 +317,7 @@ Partial Public Class Reports
             Case "Report304"
                 mHDb = CreateObject("NTFSSecAuditorRPT.Resources")
                 mHDb.WndHandle = WndHandle
-                mHDb.ErrorLogFileName = GetDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                mHDb.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                 mHDb.DBFileName = objDBHandler.DbName(".")
                 If Not IsNothing(varServers) And IsArray(varServers) Then Call mHDb.GetScheduledTasks(status, False)
                 If Not IsNothing(varDomains) And IsArray(varDomains) Then Call mHDb.GetScheduledTasks(strDomains, True)
@@ -325,7 +325,7 @@ Partial Public Class Reports
             Case "Report305"
                 mHDb = CreateObject("ARKRpt70.SystemInfo")
                 mHDb.WndHandle = WndHandle
-                mHDb.ErrorLogFileName = GetDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                mHDb.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                 mHDb.DBFileName = objDBHandler.DbName(".")
                 If Not IsNothing(varServers) And IsArray(varServers) Then Call mHDb.GetApplications(status, False)
                 If Not IsNothing(varDomains) And IsArray(varDomains) Then Call mHDb.GetApplications(strDomains, True)
@@ -334,7 +334,7 @@ Partial Public Class Reports
             Case "Report318"
                 mHDb = CreateObject("ARKRpt70.UsersGroups")
                 mHDb.WndHandle = WndHandle
-                mHDb.ErrorLogFileName = GetDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                mHDb.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                 mHDb.DBFileName = objDBHandler.DbName(".")
                 If Not IsNothing(varServers) And IsArray(varServers) Then Call mHDb.GetPrivileges(status, False)
                 If Not IsNothing(varDomains) And IsArray(varDomains) Then Call mHDb.GetPrivileges(strDomains, True)
@@ -348,14 +348,14 @@ Partial Public Class Reports
             If (nSrv > 0) Then
                 If strReportID <> "Report114" Then
                     For o = 0 To nSrv - 1
-                        If Trim(status(o)) <> "" Then Call JobManagerRptImp(status(o), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, objDBHandler.DbName("."), objDBHandler.SingleSQLDbName(".")), Nothing, Nothing)
+                        If Trim(status(o)) <> "" Then Call SetStatus(status(o), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, objDBHandler.DbName("."), objDBHandler.SingleSQLDbName(".")), Nothing, Nothing)
                     Next o
                 End If
             End If
             If (nDomain > 0) Then
                 If strReportID <> "Report114" Then
                     For o = 0 To nDomain - 1
-                        If Trim(strDomains(o)) <> "" Then Call JobManagerRptImp(strDomains(o), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, objDBHandler.DbName("."), objDBHandler.SingleSQLDbName(".")), Nothing, Nothing)
+                        If Trim(strDomains(o)) <> "" Then Call SetStatus(strDomains(o), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, objDBHandler.DbName("."), objDBHandler.SingleSQLDbName(".")), Nothing, Nothing)
                     Next o
                 End If
             End If
@@ -364,7 +364,7 @@ Partial Public Class Reports
                 If (nSrv > 0) Then
                     If strReportID <> "Report114" Then
                         For o = 0 To nSrv - 1
-                            If Trim(strServerNames(o)) <> "" Then Call JobManagerRptImp(strServerNames(o), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, objDBHandler.DbName("."), objDBHandler.SingleSQLDbName(".")), Nothing, Nothing)
+                            If Trim(strServerNames(o)) <> "" Then Call SetStatus(strServerNames(o), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, objDBHandler.DbName("."), objDBHandler.SingleSQLDbName(".")), Nothing, Nothing)
                         Next o
                     End If
                 End If
@@ -372,14 +372,14 @@ Partial Public Class Reports
                 If (nSrv > 0) Then
                     If strReportID <> "Report114" Then
                         For o = 0 To nSrv - 1
-                            If Trim(status(o)) <> "" Then Call JobManagerRptImp(status(o), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, objDBHandler.DbName("."), objDBHandler.SingleSQLDbName(".")), Nothing, Nothing)
+                            If Trim(status(o)) <> "" Then Call SetStatus(status(o), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, objDBHandler.DbName("."), objDBHandler.SingleSQLDbName(".")), Nothing, Nothing)
                         Next o
                     End If
                 End If
                 If (nDomain > 0) Then
                     If strReportID <> "Report114" Then
                         For o = 0 To nDomain - 1
-                            If Trim(strDomains(o)) <> "" Then Call JobManagerRptImp(strDomains(o), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, objDBHandler.DbName("."), objDBHandler.SingleSQLDbName(".")), Nothing, Nothing)
+                            If Trim(strDomains(o)) <> "" Then Call SetStatus(strDomains(o), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, objDBHandler.DbName("."), objDBHandler.SingleSQLDbName(".")), Nothing, Nothing)
                         Next o
                     End If
                 End If

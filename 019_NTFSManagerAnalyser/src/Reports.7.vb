@@ -32,7 +32,7 @@ Partial Public Class Reports
         Dim rsShareSecurity As Object
         Dim rsShareProp As Object
         Dim ConnectionObj As Object
-        Dim BuiltinReport As NTFSManagerDataCom.BuiltinReports
+        Dim BuiltinReport As NTFSAuditorDataCom.BuiltinReports
         Dim tablename As String()
         Dim result As DialogResult
 
@@ -57,7 +57,7 @@ Partial Public Class Reports
         rsShareProp = Nothing
         rsShareSecurity = Nothing
 
-        With yqOS1
+        With m_objDataHandler
 
             .GGrid.ColumnCount = 0
 
@@ -91,7 +91,7 @@ Partial Public Class Reports
                                 For j = 0 To UBound(Tables)
                                     ZapSQLTable(Tables(j), mGlob.NTFS_AUDITOR & "-" & My.Computer.Name, "")
 
-                                    ZapSQLTable("[" & yqOS1.Gstr_TableTimeStamp & "tblStatus]", mGlob.NTFS_AUDITOR & "-" & My.Computer.Name, "ReportName = " & Quotes(ReportId))
+                                    ZapSQLTable("[" & m_objDataHandler.Gstr_TableTimeStamp & "tblStatus]", mGlob.NTFS_AUDITOR & "-" & My.Computer.Name, "ReportName = " & Quotes(ReportId))
 
                                 Next
                             End If
@@ -112,7 +112,7 @@ Partial Public Class Reports
                     If Trim(CStr(sectionarray(i))) <> "" Then
                         fb(sectionarray(i), IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), ReportId, Recollect, Membership, CallerClsFlag)
 
-                        GetBuiltinReportStatus(sectionarray(i) & "|" & Recollect & "|" & Membership & "|" & ReCollectPermissions, ReportId, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), status, yqOS1.Gstr_TableTimeStamp)
+                        GetBuiltinReportStatus(sectionarray(i) & "|" & Recollect & "|" & Membership & "|" & ReCollectPermissions, ReportId, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), status, m_objDataHandler.Gstr_TableTimeStamp)
 
 
                         ' result is only set when the status is "C". Without a prompt it keeps
@@ -203,14 +203,14 @@ Partial Public Class Reports
                     If ReportId <> "Report214" And ReportId <> "Report224" And ReportId <> "Report211" And ReportId <> "Report222" Then
                         objShared.GetFolderPermissions(ShareName, Share, accessmask, tablename(0), tablename(1), ReCollectPermissions)
                     ElseIf (ReportId = "Report214" Or ReportId = "Report224" Or ReportId = "Report211" Or ReportId = "Report222") Then
-                        BuiltinReport = New NTFSManagerDataCom.BuiltinReports
+                        BuiltinReport = New NTFSAuditorDataCom.BuiltinReports
 
                         BuiltinReport.AppPath = b.j.GStr_AppPath
                         BuiltinReport.ReportId = ReportId
                         BuiltinReport.ConnectionMGRObject = p10BaZ
                         BuiltinReport.ErrorLogFileName = .GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                         BuiltinReport.MainWindowHandle = PermissionsReportFolderNameWindowHandle
-                        BuiltinReport.TimeStampName = yqOS1.Gstr_TableTimeStamp
+                        BuiltinReport.TimeStampName = m_objDataHandler.Gstr_TableTimeStamp
                         BuiltinReport.IncludeMembership = IncludeMembership
                         BuiltinReport.IncludeSID = IncludeSID
                         BuiltinReport.ValidatorInfo = ValidatorInfo
@@ -240,14 +240,14 @@ Partial Public Class Reports
                         objShared.GetFilePermissions(ShareName, Share, accessmask, tablename(0), tablename(1), ReCollectPermissions)
                     Else
 
-                        BuiltinReport = New NTFSManagerDataCom.BuiltinReports
+                        BuiltinReport = New NTFSAuditorDataCom.BuiltinReports
 
                         BuiltinReport.AppPath = b.j.GStr_AppPath
                         BuiltinReport.ReportId = ReportId
                         BuiltinReport.ConnectionMGRObject = p10BaZ
                         BuiltinReport.ErrorLogFileName = .GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                         BuiltinReport.MainWindowHandle = PermissionsReportFolderNameWindowHandle
-                        BuiltinReport.TimeStampName = yqOS1.Gstr_TableTimeStamp
+                        BuiltinReport.TimeStampName = m_objDataHandler.Gstr_TableTimeStamp
                         BuiltinReport.IncludeMembership = IncludeMembership
                         BuiltinReport.IncludeSID = IncludeSID
                         BuiltinReport.ValidatorInfo = ValidatorInfo

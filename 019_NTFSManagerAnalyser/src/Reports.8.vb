@@ -18,7 +18,7 @@ Partial Public Class Reports
         oADORst = CreateObject("ADODB.Recordset")
         oADOCon = CreateObject("ADODB.Connection")
         strFolderPath = Nothing
-        oADOCon.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & yqOS1.DbName("Reports"))
+        oADOCon.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & m_objDataHandler.DbName("Reports"))
         oADORst.Open("Select [Folder Path] from tblSharedFoldersList where [ReportID] = " & Quotes(reportID), oADOCon, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
         Do While Not oADORst.EOF
             result = result & IIf(result = "", "", " or ") & "(" & columnName & " like " & Quotes("%" & oADORst("folder path").Value & "%") & ")"
@@ -76,9 +76,9 @@ ErrorHandler:
                 If oADOCon.State Then
                     strSQL = String.Empty
                     If IsSearchReport = True Then
-                        strSQL = "SELECT * FROM [" & yqOS1.Gstr_TableTimeStamp & "tblSharedFoldersList]" & " " & "WHERE" & " " & "[Folder Path]" & " " & "=" & " " & Quotes(folderPath) & " " & "AND [TaskName] = " & Quotes(reportID)
+                        strSQL = "SELECT * FROM [" & m_objDataHandler.Gstr_TableTimeStamp & "tblSharedFoldersList]" & " " & "WHERE" & " " & "[Folder Path]" & " " & "=" & " " & Quotes(folderPath) & " " & "AND [TaskName] = " & Quotes(reportID)
                     Else
-                        strSQL = "SELECT * FROM [" & yqOS1.Gstr_TableTimeStamp & "tblSharedFoldersList]" & " " & "WHERE" & " " & "[Folder Path]" & " " & "=" & " " & Quotes(folderPath) & " " & "AND [ReportID] = " & Quotes(reportID)
+                        strSQL = "SELECT * FROM [" & m_objDataHandler.Gstr_TableTimeStamp & "tblSharedFoldersList]" & " " & "WHERE" & " " & "[Folder Path]" & " " & "=" & " " & Quotes(folderPath) & " " & "AND [ReportID] = " & Quotes(reportID)
 
                     End If
 
@@ -145,9 +145,9 @@ ErrorHandler:
             If OpenDBConnectionEx(oADOCon, dbPath) Then
                 strstuff = String.Empty
                 If IsSearchReport = True Then
-                    strstuff = "SELECT * FROM [" & yqOS1.Gstr_TableTimeStamp & "tblFolderPermReportLevelOptions] " & " " & "WHERE [TaskName] = " & Quotes(reportID)
+                    strstuff = "SELECT * FROM [" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolderPermReportLevelOptions] " & " " & "WHERE [TaskName] = " & Quotes(reportID)
                 Else
-                    strstuff = "SELECT * FROM [" & yqOS1.Gstr_TableTimeStamp & "tblFolderPermReportLevelOptions] " & " " & "WHERE [ReportID] = " & Quotes(reportID)
+                    strstuff = "SELECT * FROM [" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolderPermReportLevelOptions] " & " " & "WHERE [ReportID] = " & Quotes(reportID)
                 End If
                 If OpenRecordsetEx(oADOCon, oADORst, strstuff) Then
                     If Not oADORst.EOF Then
@@ -195,7 +195,7 @@ CleanUp:
             End If
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
             If OpenDBConnectionEx(oADOCon, dbPath) Then
-                oADOCon.Execute("insert into [" & yqOS1.Gstr_TableTimeStamp & "tblstatus] ([Folder Path], [ReportName], [ReportStatus],[CurrentWindowHandle],[ReportDate])  values(" & Quotes(folderPath) & "," & Quotes(strReportName) & "," & Quotes(reportStatus) & "," & Quotes(windowHandle) & "," & Quotes(reportDate) & ")", , 128S)
+                oADOCon.Execute("insert into [" & m_objDataHandler.Gstr_TableTimeStamp & "tblstatus] ([Folder Path], [ReportName], [ReportStatus],[CurrentWindowHandle],[ReportDate])  values(" & Quotes(folderPath) & "," & Quotes(strReportName) & "," & Quotes(reportStatus) & "," & Quotes(windowHandle) & "," & Quotes(reportDate) & ")", , 128S)
                 CloseDBConnectionEx(oADOCon)
             End If
         End If

@@ -32,7 +32,7 @@ Partial Public Class Reports
         Dim DomainFolderToAnalyseData() As Object = Nothing
         Dim ShareSecurityOK As Boolean
         Dim db As NTFSManagerAnalyser.DataHandler
-        db = yqOS1
+        db = m_objDataHandler
         db.GGrid.ColumnCount = 0
         p = 0
         k = 0
@@ -46,7 +46,7 @@ Partial Public Class Reports
         objNTFSCmd = CreateObject("NTFSSecAuditorRPT.Resources")
         With objNTFSCmd
             .WndHandle = WndHandle
-            .ErrorLogFileName = yqOS1.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+            .ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
             .DBFileName = db.DbName(".")
 
         End With
@@ -57,12 +57,12 @@ Partial Public Class Reports
             objNTFSCmd.IsMDB = False
             ' The query uses Where 1=2, so it returns no rows: an empty recordset with the table's
             ' columns, which the collector fills. If opening it fails, nothing is collected.
-            If Not GetSQLRecordSet(pRs, pRs2, NTFS_AUDITOR & "-" & My.Computer.Name, "Select * from [" & yqOS1.Gstr_TableTimeStamp & "tblShare] Where 1=2") Then Exit Sub
+            If Not GetSQLRecordSet(pRs, pRs2, NTFS_AUDITOR & "-" & My.Computer.Name, "Select * from [" & m_objDataHandler.Gstr_TableTimeStamp & "tblShare] Where 1=2") Then Exit Sub
             objNTFSCmd.rsShareProp = pRs2
             If ReportName = "Report17" Then
                 ' The share-security recordset reuses the connection held in pRs and is opened
                 ' only for Report17.
-                If Not GetSQLRecordSet(pRs, pRs3, NTFS_AUDITOR & "-" & My.Computer.Name, "Select * from [" & yqOS1.Gstr_TableTimeStamp & "tblShareSecurity] Where 1=2") Then Exit Sub
+                If Not GetSQLRecordSet(pRs, pRs3, NTFS_AUDITOR & "-" & My.Computer.Name, "Select * from [" & m_objDataHandler.Gstr_TableTimeStamp & "tblShareSecurity] Where 1=2") Then Exit Sub
                 objNTFSCmd.rsShareSecurity = pRs3
             End If
         ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
@@ -81,7 +81,7 @@ Partial Public Class Reports
                                     ReportStatusSQL = "Select ReportStatus from tblStatus Where Src=" & Quotes(FolderToAnalyse(j)) & "And ReportName =" & Quotes(AllSharesName(i))
                                     ReportStatusDatabase = db.DbName(".")
                                 ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-                                    ReportStatusSQL = "Select ReportStatus from [" & yqOS1.Gstr_TableTimeStamp & "tblStatus] Where [Src]=" & Quotes(FolderToAnalyse(j)) & "And [ReportName] =" & Quotes(AllSharesName(i))
+                                    ReportStatusSQL = "Select ReportStatus from [" & m_objDataHandler.Gstr_TableTimeStamp & "tblStatus] Where [Src]=" & Quotes(FolderToAnalyse(j)) & "And [ReportName] =" & Quotes(AllSharesName(i))
                                     ReportStatusDatabase = NTFS_AUDITOR & "-" & My.Computer.Name
                                 End If
 
@@ -119,7 +119,7 @@ Partial Public Class Reports
                                     ' The database argument is the database file name for the MDB
                                     ' backend and the single SQL database name for the other
                                     ' backend.
-                                    AutoCreateReports(FolderToAnalyseData(m), AllSharesName(i), IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, db.DbName("."), db.SingleSQLDbName(".")), Nothing, TypeofFolder)
+                                    SetStatus(FolderToAnalyseData(m), AllSharesName(i), IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, db.DbName("."), db.SingleSQLDbName(".")), Nothing, TypeofFolder)
                                 End If
                             Next
                         End If
@@ -143,7 +143,7 @@ Partial Public Class Reports
                                     ReportStatusSQL = "Select ReportStatus from tblStatus Where Src=" & Quotes(DomainFolderToAnalyse(j)) & "And ReportName =" & Quotes(AllSharesName(i))
                                     ReportStatusDatabase = db.DbName(".")
                                 ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-                                    ReportStatusSQL = "Select ReportStatus from [" & yqOS1.Gstr_TableTimeStamp & "tblStatus] Where Src=" & Quotes(DomainFolderToAnalyse(j)) & "And ReportName =" & Quotes(AllSharesName(i))
+                                    ReportStatusSQL = "Select ReportStatus from [" & m_objDataHandler.Gstr_TableTimeStamp & "tblStatus] Where Src=" & Quotes(DomainFolderToAnalyse(j)) & "And ReportName =" & Quotes(AllSharesName(i))
                                     ReportStatusDatabase = NTFS_AUDITOR & "-" & My.Computer.Name
                                 End If
                                 If Not (HasData(ReportStatusSQL, ReportStatusDatabase)) Then
@@ -165,7 +165,7 @@ Partial Public Class Reports
                                 If Trim(DomainFolderToAnalyseData(m)) <> "" Then
 
 
-                                    AutoCreateReports(DomainFolderToAnalyseData(m), AllSharesName(i), IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, db.DbName("."), db.SingleSQLDbName(".")), Nothing, TypeofFolder)
+                                    SetStatus(DomainFolderToAnalyseData(m), AllSharesName(i), IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, db.DbName("."), db.SingleSQLDbName(".")), Nothing, TypeofFolder)
                                 End If
 
                             Next

@@ -567,7 +567,7 @@ Partial Public Class Reports
             ' Domains = v1 OR Domains = v2 OR" before trimming.
             For numCriteria1 = 0 To UBound1
                 strCriteria = strCriteria & " " _
-                                & strCriteima1 & " = " & Misc.DBObject.Quotes(varCriteria1(numCriteria1)) & strColumnOper
+                                & strCriteima1 & " = " & mGlob.Quotes(varCriteria1(numCriteria1)) & strColumnOper
             Next numCriteria1
 
             ' The trailing operator is cut by its own length (3 for " OR", 4 for " AND") and the
@@ -584,13 +584,13 @@ Partial Public Class Reports
                 If strReportID <> "Report114" Then
                     For numCriteria2 = 0 To UBound2
                         strCriteria = strCriteria & " " _
-                                        & strCriteima2 & " = " & Misc.DBObject.Quotes(varCriteria2(numCriteria2)) _
+                                        & strCriteima2 & " = " & mGlob.Quotes(varCriteria2(numCriteria2)) _
                                         & " OR"
                     Next numCriteria2
                 Else
                     For numCriteria2 = 0 To UBound2
                         strCriteria = strCriteria & " " _
-                                        & strCriteima2 & " = " & Misc.DBObject.Quotes(Mid(varCriteria2(numCriteria2), 3)) _
+                                        & strCriteima2 & " = " & mGlob.Quotes(Mid(varCriteria2(numCriteria2), 3)) _
                                         & " OR"
                     Next numCriteria2
 
@@ -615,7 +615,7 @@ Partial Public Class Reports
         strCriteria = Nothing
         ' An empty path yields Nothing, as does any error caught below. Callers must treat Nothing
         ' as meaning no folder condition.
-        If (Not Pelvera.NTFSSecurityManagementSuite.Common.Misc.DBObject.ISEmpty(strUNCPath)) Then
+        If (Not mGlob.ISEmpty(strUNCPath)) Then
             ' A search report always filters on [Folder/File Path] and ignores strColumn.
             ' Otherwise strColumn is used, defaulting to [Folder Path].
             If IsSearchReport = False Then
@@ -623,10 +623,10 @@ Partial Public Class Reports
                 ' value. "\\srv\share" gives "([Folder Path] like ", then Quotes of
                 ' "%\\srv\share%", then ")".
                 strCriteria = "(" + strColumn & " like " &
-                Pelvera.NTFSSecurityManagementSuite.Common.Misc.DBObject.Quotes("%" + strUNCPath + "%") + ")"
+                mGlob.Quotes("%" + strUNCPath + "%") + ")"
             Else
                 strCriteria = "([Folder/File Path] like " &
-                Pelvera.NTFSSecurityManagementSuite.Common.Misc.DBObject.Quotes("%" + strUNCPath + "%") + ")"
+                mGlob.Quotes("%" + strUNCPath + "%") + ")"
             End If
         End If
 
