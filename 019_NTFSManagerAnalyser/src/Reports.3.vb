@@ -13,7 +13,7 @@ Partial Public Class Reports
     ''' <summary>
     ''' Returns only the FROM and WHERE part of a report query, always starting with " From" or
     ''' empty, so the caller must put the column list in front. FilterCriteria is read only by the
-    ''' folder, file and search branches. Which branch runs depends on DBHandler.GStr_Tab,
+    ''' folder, file and search branches. Which branch runs depends on m_objDataHandler.GStr_Tab,
     ''' ADConnectionManager.BackEndDatabase, IsSearchReport, IsAuditReport, InheritanceMode and
     ''' EnumMode.
     ''' </summary>
@@ -206,8 +206,8 @@ Partial Public Class Reports
                     ' query to this machine's database and to the table set for the current
                     ' Gstr_TableTimeStamp. For example, tblShare is named
                     ' [<NTFS_AUDITOR>-<computer>].dbo.[<stamp>tblShare].
-                    SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblShare] where ([ShareType] in (Select [name] from [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblReportConfig] where name is not null) or ShareName like 'Error:%')" & _
-                                " And (DomainName in (Select detail1 from [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblReportConfig] where detail1 is not null) or ServerName in (Select detail1 from [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblReportConfig] where [detail1] is not null) and [DomainName] = ' ')"
+                    SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblShare] where ([ShareType] in (Select [name] from [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblReportConfig] where name is not null) or ShareName like 'Error:%')" & _
+                                " And (DomainName in (Select detail1 from [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblReportConfig] where detail1 is not null) or ServerName in (Select detail1 from [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblReportConfig] where [detail1] is not null) and [DomainName] = ' ')"
 
                 Else
                     SelectClause = " From tblShare where ([ShareType] in (Select name from tblReportConfig where name <> null) or ShareName like 'Error:%')" & _
@@ -218,19 +218,19 @@ Partial Public Class Reports
                 If ADConnectionManager.BackEndDatabase = 1 Then
                     ' Share rows are joined to their security rows on domain, server and ShareName
                     ' = SecShareName. Only the share filters use tblReportConfig.
-                    SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblShare]," & _
-                                "[" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblShareSecurity] where ([ShareType] in (Select [name] from [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblReportConfig] where [name] is not null) or " & _
+                    SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblShare]," & _
+                                "[" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblShareSecurity] where ([ShareType] in (Select [name] from [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblReportConfig] where [name] is not null) or " & _
                                 "[ShareName] like 'Error%') And " & _
-                                "([" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblShare].DomainName in " & _
-                                "(Select detail1 from [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblReportConfig] where detail1 is not null) or " & _
-                                "[" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblShare].[ServerName] in " & _
-                                "(Select detail1 from [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblReportConfig] where [detail1] is not null) and" & _
-                                " [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblShare].[DomainName ]= ' ') And" & _
-                                " [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblShare].DomainName =" & _
-                                "[" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblShareSecurity].[DomainName] And [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblShare].ServerName =" & _
-                                "[" & DBHandler.Gstr_TableTimeStamp & "tblShareSecurity].ServerName And" & _
-                                " [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblShare].[ShareName] =" & _
-                                "[" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblShareSecurity].[SecShareName]"
+                                "([" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblShare].DomainName in " & _
+                                "(Select detail1 from [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblReportConfig] where detail1 is not null) or " & _
+                                "[" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblShare].[ServerName] in " & _
+                                "(Select detail1 from [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblReportConfig] where [detail1] is not null) and" & _
+                                " [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblShare].[DomainName ]= ' ') And" & _
+                                " [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblShare].DomainName =" & _
+                                "[" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblShareSecurity].[DomainName] And [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblShare].ServerName =" & _
+                                "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblShareSecurity].ServerName And" & _
+                                " [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblShare].[ShareName] =" & _
+                                "[" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblShareSecurity].[SecShareName]"
                 Else
                     ' Local form of the same share and share-security join.
                     SelectClause = " From tblShare,tblShareSecurity where ([ShareType] in (Select name from tblReportConfig where name <> null) or [ShareName] like 'Error%') And " & _
@@ -253,10 +253,10 @@ Partial Public Class Reports
                     ' Folder rows are joined to security rows on host, folder name, path and
                     ' share. Only accounts listed in tblAccountsList under this report's ID are
                     ' kept.
-                    SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblUserGroups-Folders], [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblUserGroups-FolderSecurity]" & _
-                                   " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblUserGroups-Folders].[Host Name] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblUserGroups-FolderSecurity].[Host Name] " & _
+                    SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-Folders], [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-FolderSecurity]" & _
+                                   " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-Folders].[Host Name] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-FolderSecurity].[Host Name] " & _
                                    " And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName " & _
-                                   " And [User Name] in (Select [Account name] from [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblAccountsList] where [ReportID] = " & Quotes(rpName) & ")"
+                                   " And [User Name] in (Select [Account name] from [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblAccountsList] where [ReportID] = " & Quotes(rpName) & ")"
                 Else
                     ' Local form of the same join. Unqualified names such as SecFolderPath and
                     ' [Folder Path] must each exist in only one of the two tables, or the column
@@ -275,8 +275,8 @@ Partial Public Class Reports
                 If ADConnectionManager.BackEndDatabase = 1 Then
                     ' This report has no account list, so every account in these tables is
                     ' included.
-                    SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups], [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups-FolderSecurity]" & _
-                                   " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups].[Host Name] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups-FolderSecurity].[Host Name] " & _
+                    SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups], [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups-FolderSecurity]" & _
+                                   " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups].[Host Name] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups-FolderSecurity].[Host Name] " & _
                                    " And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
 
 
@@ -294,8 +294,8 @@ Partial Public Class Reports
 
                 FilCrit = CriteriaSQL(FilterCriteria, "[Folder Path]")
                 If ADConnectionManager.BackEndDatabase = 1 Then
-                    SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions], [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-User-FolderPermissionsSecurity]" & _
-                                   " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions].[Host Name] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-User-FolderPermissionsSecurity].[Host Name] " & _
+                    SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions], [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-FolderPermissionsSecurity]" & _
+                                   " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions].[Host Name] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-FolderPermissionsSecurity].[Host Name] " & _
                                    " And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
 
                 Else
@@ -312,10 +312,10 @@ Partial Public Class Reports
                 If ADConnectionManager.BackEndDatabase = 1 Then
                     ' File rows are joined to security rows on host, file name, path and share.
                     ' The rows are limited to accounts listed in tblAccountsList for this report.
-                    SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblUserGroups-Files], [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblUserGroups-FileSecurity]" & _
-                                   " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblUserGroups-Files].[Host Name] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblUserGroups-FileSecurity].[Host Name] " & _
+                    SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-Files], [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-FileSecurity]" & _
+                                   " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-Files].[Host Name] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-FileSecurity].[Host Name] " & _
                                    " And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path] = [SecFolder/FilePath] And [Share Name]=[SecShareName] " & _
-                                   " And [User Name] in (Select [Account name] from [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblAccountsList] where [ReportID] = " & Quotes(rpName) & ")"
+                                   " And [User Name] in (Select [Account name] from [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblAccountsList] where [ReportID] = " & Quotes(rpName) & ")"
 
                 Else
                     SelectClause = " From [tblUserGroups-Files], [tblUserGroups-FileSecurity]" & _
@@ -331,8 +331,8 @@ Partial Public Class Reports
                 If ADConnectionManager.BackEndDatabase = 1 Then
                     ' There is no account list here; only the join and the optional path filter
                     ' restrict the rows.
-                    SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups], [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity]" & _
-                                   " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups].[Host Name] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity].[Host Name] " & _
+                    SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups], [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity]" & _
+                                   " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups].[Host Name] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity].[Host Name] " & _
                                    " And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=[SecShareName]"
                 Else
                     SelectClause = " From [tblFiles-UserGroups], [tblFiles-UserGroups-FileSecurity]" & _
@@ -348,10 +348,10 @@ Partial Public Class Reports
                 If ADConnectionManager.BackEndDatabase = 1 Then
                     ' Effective-permission rows are joined to their security rows on host, folder
                     ' name, path and share.
-                    SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions]," & _
-                                   "[" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-User-EffectivePermissionsSecurity]" & _
-                                   " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions].[Host Name] =" & _
-                                   "[" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-User-EffectivePermissionsSecurity].[Host Name] " & _
+                    SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions]," & _
+                                   "[" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-EffectivePermissionsSecurity]" & _
+                                   " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions].[Host Name] =" & _
+                                   "[" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-EffectivePermissionsSecurity].[Host Name] " & _
                                    " And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
                 Else
                     SelectClause = " From [tblFolders-Users-EffectivePermissions],[tblFolders-User-EffectivePermissionsSecurity]" & _
@@ -367,9 +367,9 @@ Partial Public Class Reports
                 FilCrit = CriteriaSQL(FilterCriteria, "[Folder Path]")
                 If ADConnectionManager.BackEndDatabase = 1 Then
                     ' Same join for the folder-specific effective-permission tables.
-                    SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions]," & _
-                                    "[" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissionsSecurity]" & _
-                                    " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions].[Host Name] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissionsSecurity].[Host Name] " & _
+                    SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions]," & _
+                                    "[" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissionsSecurity]" & _
+                                    " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions].[Host Name] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissionsSecurity].[Host Name] " & _
                                     " And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
 
                 Else
@@ -386,8 +386,8 @@ Partial Public Class Reports
                 If ADConnectionManager.BackEndDatabase = 1 Then
                     ' Same join for file effective permissions, matched on file name and file
                     ' path.
-                    SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions], [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity]" & _
-                                " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions].[Host Name] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity].[Host Name] " & _
+                    SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions], [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity]" & _
+                                " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions].[Host Name] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity].[Host Name] " & _
                                 " And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=[SecShareName]"
                 Else
                     SelectClause = " From [tblFiles-Users-EffectivePermissions], [tblFiles-User-EffectivePermissionsSecurity]" & _
@@ -402,8 +402,8 @@ Partial Public Class Reports
                 FilCrit = CriteriaSQL(FilterCriteria, "[Folder/File Path]")
                 If ADConnectionManager.BackEndDatabase = 1 Then
                     ' Same join for the file-specific effective-permission tables.
-                    SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions], [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity]" & _
-                                    " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions].[Host Name] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity].[Host Name] " & _
+                    SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions], [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity]" & _
+                                    " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions].[Host Name] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity].[Host Name] " & _
                                     " And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=[SecShareName]"
                 Else
                     SelectClause = " From [tblFiles-Specific-EffectivePermissions], [tblFiles-Specific-EffectivePermissionsSecurity]" & _
@@ -442,11 +442,11 @@ Partial Public Class Reports
                         If ADConnectionManager.BackEndDatabase = 1 Then
                             ' Property and security rows are joined on TaskName, host, file or
                             ' folder name, path and share.
-                            SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Property]," & _
-                                            "[" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Security]" & _
-                                            " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Security].[TaskName]=" & Quotes(ReportName) & _
-                                            " And [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Property].[TaskName] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Security].[TaskName]" & _
-                                            " And [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Property].[Host Name] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Security].[Host Name] " & _
+                            SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Property]," & _
+                                            "[" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Security]" & _
+                                            " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Security].[TaskName]=" & Quotes(ReportName) & _
+                                            " And [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Property].[TaskName] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Security].[TaskName]" & _
+                                            " And [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Property].[Host Name] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Security].[Host Name] " & _
                                             " And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=SecShareName "
 
                         Else
@@ -457,11 +457,11 @@ Partial Public Class Reports
                         End If
                     Else
                         If ADConnectionManager.BackEndDatabase = 1 Then
-                            SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Property]," & _
-                                            "[" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security]" & _
-                                            " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security].[TaskName]=" & Quotes(ReportName) & _
-                                            " And [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Property].[TaskName] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security].[TaskName]" & _
-                                            " And [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Property].[Host Name] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & DBHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security].[Host Name] " & _
+                            SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Property]," & _
+                                            "[" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security]" & _
+                                            " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security].[TaskName]=" & Quotes(ReportName) & _
+                                            " And [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Property].[TaskName] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security].[TaskName]" & _
+                                            " And [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Property].[Host Name] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security].[Host Name] " & _
                                             " And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=SecShareName "
 
                         Else
