@@ -248,7 +248,7 @@ Partial Public Class DataHandler
 			' These tables have just been created above, so the migration calls can rely on the
 			' destination tables being there. Each call names the older table as the first
 			' argument and the newer one as the second. tblScheduleMast is passed to both
-			' Change_SchedReports and Change_ManagerSchedReports.
+			' UpgradeOldScheduleEntries and UpgradeSchedule.
 			If bIsScheduleMain = True Then
 				MoveDomainScanSettingsToNewTable(sFile, "tblDomScanOption", "tblDomainScanOption")
 				MoveHostScanSettingsToNewTable(sFile, "tblDomSummaryHostsList", "tblDomainSummaryHostsList")

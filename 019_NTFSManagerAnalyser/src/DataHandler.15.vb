@@ -216,7 +216,7 @@ Partial Public Class DataHandler
                                           " ([TaskName] nvarchar(255), [Report Name] nvarchar(55), [Export] nvarchar(1), " & _
                                          "[Export Path] nvarchar(255), [Export Format] nvarchar(25), [File Name] nvarchar(255), [Report Title] nvarchar(255))", , 128)
                 End If
-                ' The copies read from the older tables before DeleteTable is called with the
+                ' The copies read from the older tables before AddDateTimeColumns is called with the
                 ' prefix. Keep that order when adding steps.
                 If bIsCreated = True Then
 

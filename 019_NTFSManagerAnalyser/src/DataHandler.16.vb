@@ -13,7 +13,7 @@ Partial Public Class DataHandler
     ''' database is created and filled with the module's tables. An existing one is only touched for
     ''' the seven list/filter/schedule names. The result is True only when the database was already
     ''' there and the method left the Try before the table-creation step. That covers the early exit
-    ''' after CreateModuleLevelTables, a failed open, and an exception inside the existing-database
+    ''' after RegisterPrimaryKeys, a failed open, and an exception inside the existing-database
     ''' branch. Every path that reaches the table-creation step returns False, including a freshly
     ''' created database, so the result cannot be read as "the tables now exist".
     ''' </summary>

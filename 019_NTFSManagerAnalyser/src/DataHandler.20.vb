@@ -43,7 +43,7 @@ Partial Public Class DataHandler
             'Check the existence of the Database
             If Not String.IsNullOrEmpty(strSQLDBName) Then
                 ' True here means the database is already present. It decides both whether
-                ' ModifyingExistingDB runs and whether CreateSQLDatabase runs.
+                ' CheckScheduleNewTablesSQL runs and whether CreateSQLDatabase runs.
                 bCheckSheduleSQLDB = mGlob.CheckSQLdbExistence(strSQLDBName)
             Else
                 Return bCheckSheduleSQLDB
@@ -58,7 +58,7 @@ Partial Public Class DataHandler
                         CheckScheduleNewTablesSQL(strSQLDBName, AStr_Resource, strTimeStampedName)
                         Select Case AStr_Resource
                             ' DomainList and ServerList are not in this list. After
-                            ' ModifyingExistingDB they fall through to the reset below and
+                            ' CheckScheduleNewTablesSQL they fall through to the reset below and
                             ' return False, while these five return True here.
                             Case "Filter", "CustomView", "CustomReport", "Favorites", "Schedule"
                                 If bCheckSheduleSQLDB Then
@@ -446,7 +446,7 @@ Partial Public Class DataHandler
             ' In a VB Catch block, the Err object is filled from the caught exception, so
             ' Err.Number and Err.Description describe it. The function then returns the flag
             ' as it stood when the exception was thrown. That can be True if the exception
-            ' came from ModifyingExistingDB or the close on the existing-database path.
+            ' came from CheckScheduleNewTablesSQL or the close on the existing-database path.
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "CheckScheduleSQLDB")
 
             'Close Database Connection

@@ -73,23 +73,23 @@ Partial Public Class DataHandler
                             Exit Function
                         End If
 
-                        ' IsTableExists is given the bare prefix, not a full table name, and the
+                        ' ResourceTableExistsSQL is given the bare prefix, not a full table name, and the
                         ' creation step uses the same call to decide whether to build the whole
                         ' set. When it returns False here, the database exists and the tables are
                         ' built further down.
                         If ResourceTableExistsSQL(lObj_ADOCn, lstr_TableName) Then
-                            ' MakeTablesWithResource runs for all seven resources whose tables
+                            ' CheckNewTablesSQL runs for all seven resources whose tables
                             ' already exist, DomainList and ServerList included. For the other
-                            ' five it runs before AlterTableColumns.
+                            ' five it runs before AlterFilterTable.
                             CheckNewTablesSQL(lStr_TableSplitName, AStr_Resource)
                             ' DomainList and ServerList are left out of this exit. They continue
-                            ' to the creation step, where the same IsTableExists check is made
+                            ' to the creation step, where the same ResourceTableExistsSQL check is made
                             ' again on a second connection, and they return False.
                             Select Case AStr_Resource
                                 Case "Filter", "CustomView", "CustomReport", "Favorites", "Schedule"
 
                                     If CheckSQLDBTables = True Then
-                                        ' AlterTableColumns is also called part way through a
+                                        ' AlterFilterTable is also called part way through a
                                         ' fresh Filter-group build, so an existing database and a
                                         ' new one receive the same column adjustments.
                                         Call New NTFSAuditorManager.DataHandler().AlterFilterTable(lObj_ADOCn, lstr_TableName)
@@ -128,7 +128,7 @@ Partial Public Class DataHandler
             ' False.
             If OpenDBConnectionEx(lObj_DBCommand, lStr_TableSplitName) = True Then
 
-                ' Each Case builds its whole table set only when IsTableExists reports nothing for
+                ' Each Case builds its whole table set only when ResourceTableExistsSQL reports nothing for
                 ' the prefix, and no statement uses IF NOT EXISTS. If a table of the same name
                 ' already exists, SQL Server rejects that Create Table and the error surfaces here
                 ' as an exception. Every statement after it in the same Case is then skipped, and
@@ -233,7 +233,7 @@ Partial Public Class DataHandler
                             ' targets.
                             lObj_DBCommand.Execute("Create Table  [" & lstr_TableName & "tblReportHostInputSettings] ([Domain Name] nvarchar(255), [TaskName] nvarchar(255), [Report Name] nvarchar(55), [Host Input Option] Integer, [Profile Name] nvarchar(150), [Profile Type] Integer)", , adExecuteNoRecords)
 
-                            ' AlterTableColumns runs once the tables above exist but before
+                            ' AlterFilterTable runs once the tables above exist but before
                             ' tblConfigSettings, tblScheduledReports and the Manager tables are
                             ' created. Whatever it adjusts has to be among the earlier tables, and
                             ' moving this call up or down changes what exists when it runs.
@@ -291,7 +291,7 @@ Partial Public Class DataHandler
                         End If
 
                     ' TempScheduleInfo is not in the upgrade list at the top. It never takes the
-                    ' early True exit, and AlterTableColumns is never called for it. It builds a
+                    ' early True exit, and AlterFilterTable is never called for it. It builds a
                     ' subset of the Filter-group tables, with matching column definitions, under
                     ' its own prefix.
                     Case "TempScheduleInfo"
@@ -433,7 +433,7 @@ Partial Public Class DataHandler
                         ' This check runs whether or not the block above ran. Right after a fresh
                         ' build it finds tblDCAllAccounts and does nothing. An Enumerator database
                         ' that has the other tables but lacks this one gets it added here. Unlike
-                        ' IsTableExists, CheckExistence is given the full table name.
+                        ' ResourceTableExistsSQL, FieldExists is given the full table name.
                         If Not FieldExists(lObj_DBCommand, lstr_TableName & "tblDCAllAccounts") Then
                             ' This definition has to stay identical to the tblDCAllAccounts
                             ' statement in the block above, so both routes produce the same table.

@@ -35,7 +35,7 @@ Partial Public Class DataHandler
                 ' from here.
                 Select Case AStr_Resource
                     Case "Filter", "CustomView", "CustomReport", "Favorites", "Schedule"
-                        ' Checked again after tblCreateSql. If the file is not there at this
+                        ' Checked again after CreateOrUpdateTable. If the file is not there at this
                         ' point, these five resources go to the creation path instead of returning
                         ' True.
                         If Len(Trim(Dir(AStr_dbName, vbNormal))) = 0 Then
@@ -215,7 +215,7 @@ CreateFile:
                 AConnection.execute("Create table [tblReportHostInputSettings] ([Domain Name] Text(255), [TaskName] Text(255), [Report Name] Text(55), [Host Input Option] Number, " & _
                                        "[Profile Name] Text(150), [Profile Type] Number)", , 128)
 
-                ' CloseConnectionIfOpen gets the connection before the archive tables are made.
+                ' RegisterPrimaryKeys gets the connection before the archive tables are made.
                 ' The statements that follow still go through the same AConnection.
                 RegisterPrimaryKeys(AConnection)
                 ' This tblPrimaryKeyList has Key1 to Key7, while the Archive resource creates it

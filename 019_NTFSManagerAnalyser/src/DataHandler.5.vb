@@ -39,17 +39,17 @@ Partial Public Class DataHandler
                     ' process must run as 32-bit for Open to succeed.
                     lobj_DAO.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & lstr_ADCName)
 
-                    ' CheckFieldOrTables receives the path, not the open connection, and runs
+                    ' CreateOrUpdateTable receives the path, not the open connection, and runs
                     ' while this connection is still open on the same file.
                     Call CreateOrUpdateTable(lstr_ADCName, AStr_Resource)
 
                     Select Case AStr_Resource
                         ' Only these five of the eight checked resources can return early. For an
                         ' existing DomainList, ServerList or Manager Power Search file,
-                        ' CheckFieldOrTables runs and the function still falls through to
+                        ' CreateOrUpdateTable runs and the function still falls through to
                         ' CreateMDB.
                         Case "Filter", "CustomView", "CustomReport", "Favorites", "Schedule"
-                            ' The file is tested again after CheckFieldOrTables. If it is no
+                            ' The file is tested again after CreateOrUpdateTable. If it is no
                             ' longer there, the function goes on to the creation steps instead of
                             ' returning.
                             If Len(Trim(Dir(lstr_ADCName))) Then
@@ -76,7 +76,7 @@ Partial Public Class DataHandler
             ' Both name tests ignore case, unlike the Select Case matches above and below.
             If String.Equals("Permission Manager", AStr_Resource, StringComparison.InvariantCultureIgnoreCase) Then
                 ' For Permission Manager, when CreateMDB returns False,
-                ' GrantPermissionMakeDefaultTables handles table setup and receives only the path.
+                ' CreateNTFSManagerAnalyser handles table setup and receives only the path.
                 CreateNTFSManagerAnalyser(lstr_ADCName)
             ElseIf String.Equals("ViewReport", AStr_Resource, StringComparison.InvariantCultureIgnoreCase) And Not F_TableExists(lstr_ADCName, "tblCAPHistory") Then
                 lobj_DAO = CreateObject("ADODB.Connection")
@@ -650,7 +650,7 @@ Partial Public Class DataHandler
 
                     lobj_DAO.execute("Create Table [tblRevokeManagerFolderLevels] ([TaskName] Text(255),[ApplyUptoNlevel] Text(3),[ApplyonNlevel] Text(3),[ApplyafterNlevel] Text(3),[ApplyLeafNodes] Text(3),[Subfolderlevel] Integer,[RevokeSuffix] Text(3))", , 128S)
                 ' This case is reached only when CreateMDB returns True. On False, the Grant
-                ' tables come from GrantPermissionMakeDefaultTables instead.
+                ' tables come from CreateNTFSManagerAnalyser instead.
                 Case "Permission Manager"
 
                     lobj_DAO.execute("Create Table [tblGrantSharedFoldersList] ([TaskName] Text(255), ServerName TEXT(255),  [Folder Path] TEXT(255), [Folder Level] Integer, [Include subFolders] YesNo, ReportID Text(50),[DomainName] text(255))", , 128S)
