@@ -246,9 +246,9 @@ Partial Public Class Reports
                 ' rpName is the same key the Select Case matched, for example "Report222". It
                 ' selects this report's rows in tblAccountsList.
                 rpName = Replace(.GStr_Tab, "Reports-", "")
-                ' Folder reports pass [Folder Path] to CriteriaSQL, and file reports pass
+                ' Folder reports pass [Folder Path] to GetUNCFolderPathNameSQLCondition, and file reports pass
                 ' [Folder/File Path].
-                FilCrit = CriteriaSQL(FilterCriteria, "[Folder Path]")
+                FilCrit = GetUNCFolderPathNameSQLCondition(FilterCriteria, "[Folder Path]")
                 If ADConnectionManager.BackEndDatabase = 1 Then
                     ' Folder rows are joined to security rows on host, folder name, path and
                     ' share. Only accounts listed in tblAccountsList under this report's ID are
@@ -266,12 +266,12 @@ Partial Public Class Reports
                                    " And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName " & _
                                    " And [User Name] in (Select [Account name] from tblAccountsList where [ReportID] = " & Quotes(rpName) & ")"
                 End If
-                ' The condition from CriteriaSQL is added as one more AND term on the path column.
+                ' The condition from GetUNCFolderPathNameSQLCondition is added as one more AND term on the path column.
                 If Not IsNothing(FilCrit) Then SelectClause = SelectClause & " And " & FilCrit
             Case "Report211"
                 rpName = Replace(.GStr_Tab, "Reports-", "")
 
-                FilCrit = CriteriaSQL(FilterCriteria, "[Folder Path]")
+                FilCrit = GetUNCFolderPathNameSQLCondition(FilterCriteria, "[Folder Path]")
                 If ADConnectionManager.BackEndDatabase = 1 Then
                     ' This report has no account list, so every account in these tables is
                     ' included.
@@ -292,7 +292,7 @@ Partial Public Class Reports
             Case "Report213"
                 rpName = Replace(.GStr_Tab, "Reports-", "")
 
-                FilCrit = CriteriaSQL(FilterCriteria, "[Folder Path]")
+                FilCrit = GetUNCFolderPathNameSQLCondition(FilterCriteria, "[Folder Path]")
                 If ADConnectionManager.BackEndDatabase = 1 Then
                     SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions], [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-FolderPermissionsSecurity]" & _
                                    " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions].[Host Name] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-FolderPermissionsSecurity].[Host Name] " & _
@@ -308,7 +308,7 @@ Partial Public Class Reports
             Case "Report223"
                 rpName = Replace(.GStr_Tab, "Reports-", "")
 
-                FilCrit = CriteriaSQL(FilterCriteria, "[Folder/File Path]")
+                FilCrit = GetUNCFolderPathNameSQLCondition(FilterCriteria, "[Folder/File Path]")
                 If ADConnectionManager.BackEndDatabase = 1 Then
                     ' File rows are joined to security rows on host, file name, path and share.
                     ' The rows are limited to accounts listed in tblAccountsList for this report.
@@ -327,7 +327,7 @@ Partial Public Class Reports
             Case "Report212"
                 rpName = Replace(.GStr_Tab, "Reports-", "")
 
-                FilCrit = CriteriaSQL(FilterCriteria, "[Folder/File Path]")
+                FilCrit = GetUNCFolderPathNameSQLCondition(FilterCriteria, "[Folder/File Path]")
                 If ADConnectionManager.BackEndDatabase = 1 Then
                     ' There is no account list here; only the join and the optional path filter
                     ' restrict the rows.
@@ -344,7 +344,7 @@ Partial Public Class Reports
             Case "Report214"
                 rpName = Replace(.GStr_Tab, "Reports-", "")
 
-                FilCrit = CriteriaSQL(FilterCriteria, "[Folder Path]")
+                FilCrit = GetUNCFolderPathNameSQLCondition(FilterCriteria, "[Folder Path]")
                 If ADConnectionManager.BackEndDatabase = 1 Then
                     ' Effective-permission rows are joined to their security rows on host, folder
                     ' name, path and share.
@@ -364,7 +364,7 @@ Partial Public Class Reports
             Case "Report224"
                 rpName = Replace(.GStr_Tab, "Reports-", "")
 
-                FilCrit = CriteriaSQL(FilterCriteria, "[Folder Path]")
+                FilCrit = GetUNCFolderPathNameSQLCondition(FilterCriteria, "[Folder Path]")
                 If ADConnectionManager.BackEndDatabase = 1 Then
                     ' Same join for the folder-specific effective-permission tables.
                     SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions]," & _
@@ -382,7 +382,7 @@ Partial Public Class Reports
             Case "Report215"
                 rpName = Replace(.GStr_Tab, "Reports-", "")
 
-                FilCrit = CriteriaSQL(FilterCriteria, "[Folder/File Path]")
+                FilCrit = GetUNCFolderPathNameSQLCondition(FilterCriteria, "[Folder/File Path]")
                 If ADConnectionManager.BackEndDatabase = 1 Then
                     ' Same join for file effective permissions, matched on file name and file
                     ' path.
@@ -399,7 +399,7 @@ Partial Public Class Reports
             Case "Report225"
                 rpName = Replace(.GStr_Tab, "Reports-", "")
 
-                FilCrit = CriteriaSQL(FilterCriteria, "[Folder/File Path]")
+                FilCrit = GetUNCFolderPathNameSQLCondition(FilterCriteria, "[Folder/File Path]")
                 If ADConnectionManager.BackEndDatabase = 1 Then
                     ' Same join for the file-specific effective-permission tables.
                     SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions], [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity]" & _
@@ -435,7 +435,7 @@ Partial Public Class Reports
                 ' Any tab not listed above is treated as a saved search when IsSearchReport is
                 ' set. Its rows are picked by TaskName = ReportName in the security table.
                 If IsSearchReport = True Then
-                    FilCrit = CriteriaSQL(FilterCriteria, "[Folder Path]")
+                    FilCrit = GetUNCFolderPathNameSQLCondition(FilterCriteria, "[Folder Path]")
                     ' IsAuditReport picks the AuditPowerSearch table pair instead of the
                     ' PowerSearch pair. Apart from that, the two queries have the same shape.
                     If IsAuditReport = False Then
@@ -473,13 +473,13 @@ Partial Public Class Reports
                     End If
                     ' FilCrit only decides whether this condition is added. The value compared is
                     ' the raw FilterCriteria, matched exactly against [Share Path], not the path
-                    ' condition that CriteriaSQL built.
+                    ' condition that GetUNCFolderPathNameSQLCondition built.
                     If Not IsNothing(FilCrit) Then SelectClause = SelectClause & " And ([Share Path] = " & Quotes(FilterCriteria) & ")"
                     ' InheritanceMode 2 adds a permission filter built from ADCriteria on
                     ' [Permissions]. The text before "And" ends with a space or ")", which keeps
                     ' "And" a separate keyword.
                     If InheritanceMode = 2 Then
-                        ADStr = PermissionCriteriaSQL(ADCriteria, "[Permissions]")
+                        ADStr = GetUNCFolderPathNameSQLExclusionCondition(ADCriteria, "[Permissions]")
                         SelectClause = SelectClause & "And" & ADStr
                     End If
                 Else
