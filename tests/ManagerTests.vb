@@ -206,4 +206,27 @@ Public Class ManagerTests
         Assert.Contains("tblCriteria1", ManagerTables(strFile))
     End Sub
 
+    <Fact>
+    Public Sub Resource_AnErrorLoggedByTheLastCollectionStopsTheNextOne()
+        Dim objData As New DataHandler()
+        objData.GStr_Path = mDataFolder & Path.DirectorySeparatorChar
+        Assert.True(objData.CheckDb("Resources"))
+        objData.GStr_Resource = "Resources"
+        objData.GStr_Tab = "Resources-Shares"
+        objData.GStr_Host = "127.0.0.1"
+        objData.GStr_Interactive = "N"
+        ' The error row a share collection that failed leaves in the manager's resource file.
+        Dim cn As Object = Nothing
+        Assert.True(mGlob.OpenConnection(cn, objData.DbName(".")))
+        cn.Execute("Insert into [tblError] ([Src], [ReportName], [ErrorNumber], [ErrorItemName], [ErrorMessage]) values ('\\127.0.0.1', 'Resources', 53, 'Data', 'The network path was not found.')")
+        mGlob.CloseConnection(cn)
+
+        Dim objResource As New Resource()
+        objResource.GObj_DataHandler = objData
+        Dim strStatus As String = ""
+        ' The status is read back before any collector is started; an error ends the run there.
+        Assert.True(objResource.Collect(strStatus, False))
+        Assert.Equal("Error", strStatus)
+    End Sub
+
 End Class
