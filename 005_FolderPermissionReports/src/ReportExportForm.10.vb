@@ -68,12 +68,12 @@ Partial Friend Class ReportExportForm
         If DataAccessHelper.BackEndDatabase = 1 Then ' SQL database backup
             ADConnectionManager.BackEndDatabase = 1
             If GBool_CDConfig Then
-                ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.UseDefaultSchema
+                ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.SingleDB
             Else
-                ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.UseSQLNTFSLoaderSchema
+                ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.MultipleDB
             End If
 
-            mstrDBName = DataAccessHelper.FindDatabase(Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml"), blnFlaged, DataAccessHelper.SQLServerName, DataAccessHelper.SQLServerUserName)
+            mstrDBName = Utilities.FindDatabaseSettings(Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml"), blnFlaged, DataAccessHelper.SQLServerName, DataAccessHelper.SQLServerUserName, Nothing)
             ' A True flag uses auth mode 0 and no password is fetched; False uses mode 1 with the
             ' profile password for the user name.
             If blnFlaged Then
@@ -113,11 +113,11 @@ Partial Friend Class ReportExportForm
 
         If DataAccessHelper.BackEndDatabase = 0 Then
             ' Both sides are lowercased, so the task name matches regardless of case.
-            If Not RecordExists("Select * from tblScheduleMain where lcase(TaskName) = " & DataAccessHelper.Quotes(LCase(_taskName)), mGlob.CurrentPath("NTFSSAInfo.src", True)) Then
+            If Not RecordExists("Select * from tblScheduleMain where lcase(TaskName) = " & mGlob.Quotes(LCase(_taskName)), mGlob.CurrentPath("NTFSSAInfo.src", True)) Then
                 End
             End If
         Else
-            If Not RecordExists("Select * from [" & ADConnectionManager.GetSQLTablesName() & "InfotblScheduleMain] where LOWER(TaskName) = " & DataAccessHelper.Quotes(LCase(_taskName)), ADConnectionManager.GetSQLDBName()) Then
+            If Not RecordExists("Select * from [" & ADConnectionManager.GetSQLTablesName() & "InfotblScheduleMain] where LOWER(TaskName) = " & mGlob.Quotes(LCase(_taskName)), ADConnectionManager.GetSQLDBName()) Then
                 End
             End If
         End If
@@ -128,10 +128,10 @@ Partial Friend Class ReportExportForm
             ' 3 is adUseClient; a client cursor lets RecordCount below give the real row count
             ' instead of -1.
             _reportSource.CursorLocation = 3
-            _reportSource.Open("Select * from tblScheduleMain where lcase(TaskName) = " & DataAccessHelper.Quotes(LCase(_taskName)), _connection, 2, 3)
+            _reportSource.Open("Select * from tblScheduleMain where lcase(TaskName) = " & mGlob.Quotes(LCase(_taskName)), _connection, 2, 3)
         Else
-            If DataAccessHelper.OpenDBConnectionEx(_connection, ADConnectionManager.GetSQLDBName()) Then
-                DataAccessHelper.OpenRecordsetEx_WithLocation(_connection, _reportSource, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "InfotblScheduleMain] where LOWER(TaskName) = " & DataAccessHelper.Quotes(LCase(_taskName)), DataAccessHelper.CursorLocationEnum.adUseClient)
+            If mGlob.OpenDBConnectionEx(_connection, ADConnectionManager.GetSQLDBName()) Then
+                DataAccessHelper.OpenRecordsetEx_WithLocation(_connection, _reportSource, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "InfotblScheduleMain] where LOWER(TaskName) = " & mGlob.Quotes(LCase(_taskName)), mGlob.CursorLocationEnum.adUseClient)
             Else
                 End
             End If
@@ -153,9 +153,9 @@ Partial Friend Class ReportExportForm
         ' value leaves _progressControl unset.
         If _exportCount = 0 Or _exportCount = 1 Then ''Permission audit,Report
             If DataAccessHelper.BackEndDatabase = 0 Then
-                _reportSource.Open("Select * From tblSchedules Where lcase(TaskName) = " & DataAccessHelper.Quotes(LCase(_taskName)), _connection, 2, 3)
+                _reportSource.Open("Select * From tblSchedules Where lcase(TaskName) = " & mGlob.Quotes(LCase(_taskName)), _connection, 2, 3)
             Else
-                DataAccessHelper.OpenRecordsetEx_WithLocation(_connection, _reportSource, "Select * From [" & ADConnectionManager.GetSQLTablesName() & "InfotblSchedules] Where LOWER(TaskName) = " & DataAccessHelper.Quotes(LCase(_taskName)), DataAccessHelper.CursorLocationEnum.adUseClient)
+                DataAccessHelper.OpenRecordsetEx_WithLocation(_connection, _reportSource, "Select * From [" & ADConnectionManager.GetSQLTablesName() & "InfotblSchedules] Where LOWER(TaskName) = " & mGlob.Quotes(LCase(_taskName)), mGlob.CursorLocationEnum.adUseClient)
             End If
             If _reportSource.EOF Then
                 ' End does not raise FormClosed, so the handler is called directly to release the
@@ -202,8 +202,8 @@ Partial Friend Class ReportExportForm
 
     Private Sub HandleFormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' The recordset is closed before the connection it depends on.
-        DataAccessHelper.CloseRecordset(_reportSource, True)
-        DataAccessHelper.CloseConnection(_connection)
+        mGlob.CloseRecordset(_reportSource, True)
+        mGlob.CloseConnection(_connection)
     End Sub
 
     Public Sub FillDGrid(ByRef Grd As System.Windows.Forms.DataGridView, ByVal AStr_Query As String, ByRef AStr_DbFullPath As String, Optional ByRef AStr_GrdHeader As String = "", Optional ByRef blnMergeCol2 As Boolean = False, Optional ByRef blnClearGrid As Boolean = True)
@@ -229,8 +229,8 @@ Partial Friend Class ReportExportForm
             ARsPr.CursorLocation = 3
             ARsPr.Open(AStr_Query, AConPr, 2, 3)
         Else
-            If DataAccessHelper.OpenDBConnectionEx(AConPr, AStr_DbFullPath) Then
-                DataAccessHelper.OpenRecordsetEx_WithLocation(AConPr, ARsPr, AStr_Query, DataAccessHelper.CursorLocationEnum.adUseClient)
+            If mGlob.OpenDBConnectionEx(AConPr, AStr_DbFullPath) Then
+                DataAccessHelper.OpenRecordsetEx_WithLocation(AConPr, ARsPr, AStr_Query, mGlob.CursorLocationEnum.adUseClient)
             End If
         End If
 
@@ -280,10 +280,10 @@ Partial Friend Class ReportExportForm
             Do Until ARsPr.EOF
                 .RowCount = .RowCount + 1
                 For lngCols = 0 To .ColumnCount - 1
-                    If DataAccessHelper.Nvl(ARsPr.Fields.Item(lngCols).value, "") = "Yes" Or DataAccessHelper.Nvl(ARsPr.Fields.Item(lngCols).value, "") = "No" Then
+                    If mGlob.Nvl(ARsPr.Fields.Item(lngCols).value, "") = "Yes" Or mGlob.Nvl(ARsPr.Fields.Item(lngCols).value, "") = "No" Then
                         .Rows(.RowCount - 1).Cells(lngCols).value = ARsPr.Fields.Item(lngCols).value
                     Else
-                        .Rows(.RowCount - 1).Cells(lngCols).value = DataAccessHelper.Nvl(ARsPr.Fields.Item(lngCols).value, "")
+                        .Rows(.RowCount - 1).Cells(lngCols).value = mGlob.Nvl(ARsPr.Fields.Item(lngCols).value, "")
                     End If
 
                 Next

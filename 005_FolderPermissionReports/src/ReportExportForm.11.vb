@@ -19,23 +19,23 @@ Partial Class ReportExportForm
             criteriaRecordset = CreateObject("ADODB.Recordset")
             infoConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAInfo.src", True))
             reportsConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & _dataHandler.DbName("Reports"))
-        ElseIf DataAccessHelper.OpenDBConnectionEx(infoConnection, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName()) Then
-            DataAccessHelper.OpenDBConnectionEx(reportsConnection, _dataHandler.SingleSQLDbName("Reports"))
+        ElseIf mGlob.OpenDBConnectionEx(infoConnection, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName()) Then
+            mGlob.OpenDBConnectionEx(reportsConnection, _dataHandler.SingleSQLDbName("Reports"))
         End If
 
         If infoConnection.State Then
             If (DataAccessHelper.BackEndDatabase = 0) Then
                 ' Cursor type 0 and lock type 1 open a forward-only, read-only recordset, which is
                 ' enough for a single pass.
-                criteriaRecordset.Open("Select * from tblCriteria1 where TaskName = " & DataAccessHelper.Quotes(_taskName) & " and ReportID = " & DataAccessHelper.Quotes(_reportSource("Report Name").value), infoConnection, 0, 1)
+                criteriaRecordset.Open("Select * from tblCriteria1 where TaskName = " & mGlob.Quotes(_taskName) & " and ReportID = " & mGlob.Quotes(_reportSource("Report Name").value), infoConnection, 0, 1)
             Else
-                DataAccessHelper.OpenRecordsetEx(infoConnection, criteriaRecordset, "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "InfotblCriteria1] where TaskName = " & DataAccessHelper.Quotes(_taskName) & " and ReportID = " & DataAccessHelper.Quotes(_reportSource("Report Name").value))
+                mGlob.OpenRecordsetEx(infoConnection, criteriaRecordset, "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "InfotblCriteria1] where TaskName = " & mGlob.Quotes(_taskName) & " and ReportID = " & mGlob.Quotes(_reportSource("Report Name").value))
             End If
             If criteriaRecordset.State Then
                 Do While Not criteriaRecordset.EOF
                     ' The target table name combines the tables prefix, the handler's timestamp
                     ' and tblReportConfig, so rows go to the table of the current run.
-                    reportsConnection.Execute("Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & _dataHandler.Gstr_TableTimeStamp & "tblReportConfig] (TaskName,ReportID,Name) values (" & DataAccessHelper.Quotes(_taskName) & "," & DataAccessHelper.Quotes(criteriaRecordset("ReportID").value) & "," & DataAccessHelper.Quotes(criteriaRecordset("Criteria1").value) & ")")
+                    reportsConnection.Execute("Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & _dataHandler.Gstr_TableTimeStamp & "tblReportConfig] (TaskName,ReportID,Name) values (" & mGlob.Quotes(_taskName) & "," & mGlob.Quotes(criteriaRecordset("ReportID").value) & "," & mGlob.Quotes(criteriaRecordset("Criteria1").value) & ")")
                     criteriaRecordset.MoveNext()
                 Loop
                 criteriaRecordset.Close()
@@ -66,8 +66,8 @@ Partial Class ReportExportForm
             criteriaRecordset = CreateObject("ADODB.Recordset")
             infoConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAInfo.src", True))
             reportsConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & _dataHandler.DbName("Reports"))
-        ElseIf DataAccessHelper.OpenDBConnectionEx(infoConnection, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName()) Then
-            DataAccessHelper.OpenDBConnectionEx(reportsConnection, _dataHandler.SingleSQLDbName("Reports"))
+        ElseIf mGlob.OpenDBConnectionEx(infoConnection, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName()) Then
+            mGlob.OpenDBConnectionEx(reportsConnection, _dataHandler.SingleSQLDbName("Reports"))
         End If
 
         If infoConnection.State Then
@@ -75,9 +75,9 @@ Partial Class ReportExportForm
             ' text fails the conversion to Short.
             reportNumber = Replace(_reportSource("Report Name").value, "Report", "")
             If (DataAccessHelper.BackEndDatabase = 0) Then
-                criteriaRecordset.Open("Select * from tblCriteria2 where TaskName = " & DataAccessHelper.Quotes(_taskName) & " and ReportID = " & DataAccessHelper.Quotes(_reportSource("Report Name").value), infoConnection, 0, 1)
+                criteriaRecordset.Open("Select * from tblCriteria2 where TaskName = " & mGlob.Quotes(_taskName) & " and ReportID = " & mGlob.Quotes(_reportSource("Report Name").value), infoConnection, 0, 1)
             Else
-                DataAccessHelper.OpenRecordsetEx(infoConnection, criteriaRecordset, "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "InfotblCriteria2] where TaskName = " & DataAccessHelper.Quotes(_taskName) & " and ReportID = " & DataAccessHelper.Quotes(_reportSource("Report Name").value))
+                mGlob.OpenRecordsetEx(infoConnection, criteriaRecordset, "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "InfotblCriteria2] where TaskName = " & mGlob.Quotes(_taskName) & " and ReportID = " & mGlob.Quotes(_reportSource("Report Name").value))
             End If
             If criteriaRecordset.State Then
                 Do While Not criteriaRecordset.EOF
@@ -95,7 +95,7 @@ Partial Class ReportExportForm
                             detail = Mid(criteriaRecordset("Criteria2").value, InStr(criteriaRecordset("Criteria2").value, "\") + 1)
                         End If
                     End If
-                    reportsConnection.Execute("Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & _dataHandler.Gstr_TableTimeStamp & "tblReportConfig] (TaskName,ReportID,Detail) values (" & DataAccessHelper.Quotes(_taskName) & "," & DataAccessHelper.Quotes(criteriaRecordset("ReportID").value) & "," & DataAccessHelper.Quotes(detail) & ")")
+                    reportsConnection.Execute("Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & _dataHandler.Gstr_TableTimeStamp & "tblReportConfig] (TaskName,ReportID,Detail) values (" & mGlob.Quotes(_taskName) & "," & mGlob.Quotes(criteriaRecordset("ReportID").value) & "," & mGlob.Quotes(detail) & ")")
                     criteriaRecordset.MoveNext()
                 Loop
                 criteriaRecordset.Close()

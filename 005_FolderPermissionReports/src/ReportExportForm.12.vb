@@ -57,8 +57,8 @@ errHandler:
             ConProgrammersGroups.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & MstrDbName)
             ConRecordset.Open(p_Query, ConProgrammersGroups, 0, 1)
         Else
-            If DataAccessHelper.OpenDBConnectionEx(ConProgrammersGroups, MstrDbName) Then
-                DataAccessHelper.OpenRecordsetEx(ConProgrammersGroups, ConRecordset, p_Query)
+            If mGlob.OpenDBConnectionEx(ConProgrammersGroups, MstrDbName) Then
+                mGlob.OpenRecordsetEx(ConProgrammersGroups, ConRecordset, p_Query)
             End If
         End If
         RecordExists = Not ConRecordset.EOF
@@ -66,14 +66,14 @@ errHandler:
 ' through the helper for the active back end.
 errHandler:
         If DataAccessHelper.BackEndDatabase = 0 Then
-            DataAccessHelper.CloseRecordset(ConRecordset, True)
+            mGlob.CloseRecordset(ConRecordset, True)
         Else
-            DataAccessHelper.CloseRecordsetEx(ConRecordset)
+            mGlob.CloseRecordsetEx(ConRecordset)
         End If
         If DataAccessHelper.BackEndDatabase = 0 Then
-            DataAccessHelper.CloseConnection(ConProgrammersGroups)
+            mGlob.CloseConnection(ConProgrammersGroups)
         Else
-            DataAccessHelper.CloseDBConnectionEx(ConProgrammersGroups)
+            mGlob.CloseDBConnectionEx(ConProgrammersGroups)
         End If
     End Function
 #End Region
@@ -140,7 +140,7 @@ errHandler:
         ConRecordHostLists = Nothing
         StrTableName = String.Empty
         ' Does nothing unless both the domain and the database name are non-empty.
-        If (Not DataAccessHelper.ISEmpty(StrDName)) And (Not DataAccessHelper.ISEmpty(DBName)) Then
+        If (Not mGlob.ISEmpty(StrDName)) And (Not mGlob.ISEmpty(DBName)) Then
             If DataAccessHelper.BackEndDatabase = 0 Then
                 ConRecordHostLists = CreateObject("ADODB.Connection")
                 ConNTFSSAInfo = CreateObject("ADODB.Connection")
@@ -151,8 +151,8 @@ errHandler:
                 ConNTFSSAInfo.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & _dataHandler.DbName((DBName)))
                 StrTableName = "tblDomainSummaryHostsList"
             Else
-                If DataAccessHelper.OpenDBConnectionEx(ConRecordHostLists, ADConnectionManager.GetSQLDBName()) Then
-                    DataAccessHelper.OpenDBConnectionEx(ConNTFSSAInfo, _dataHandler.SingleSQLDbName((DBName)))
+                If mGlob.OpenDBConnectionEx(ConRecordHostLists, ADConnectionManager.GetSQLDBName()) Then
+                    mGlob.OpenDBConnectionEx(ConNTFSSAInfo, _dataHandler.SingleSQLDbName((DBName)))
                     ' In SQL mode the target table name carries the table prefix and the data
                     ' handler's timestamp.
                     StrTableName = "[" & ADConnectionManager.GetSQLTablesName() & _dataHandler.Gstr_TableTimeStamp & "tblDomainSummaryHostsList]"
@@ -162,16 +162,16 @@ errHandler:
                 If DataAccessHelper.BackEndDatabase = 0 Then
                     ' Both sides are lowercased, so task and domain names match regardless of
                     ' case.
-                    ConHostLists.Open("Select * from tblDomainSummaryHostsList where lcase(TaskName) = " & LCase(DataAccessHelper.Quotes(_taskName)) & " and lcase([Domain Name]) = " & DataAccessHelper.Quotes(LCase(StrDName)), ConRecordHostLists, 0, 1)
+                    ConHostLists.Open("Select * from tblDomainSummaryHostsList where lcase(TaskName) = " & LCase(mGlob.Quotes(_taskName)) & " and lcase([Domain Name]) = " & mGlob.Quotes(LCase(StrDName)), ConRecordHostLists, 0, 1)
                 Else
-                    DataAccessHelper.OpenRecordsetEx(ConRecordHostLists, ConHostLists, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "InfotblDomainSummaryHostsList] where LOWER(TaskName) = " & LCase(DataAccessHelper.Quotes(_taskName)) & " and LOWER([Domain Name]) = " & DataAccessHelper.Quotes(LCase(StrDName)))
+                    mGlob.OpenRecordsetEx(ConRecordHostLists, ConHostLists, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "InfotblDomainSummaryHostsList] where LOWER(TaskName) = " & LCase(mGlob.Quotes(_taskName)) & " and LOWER([Domain Name]) = " & mGlob.Quotes(LCase(StrDName)))
                 End If
                 If ConHostLists.State Then
                     If ConNTFSSAInfo.State Then
                         ' Rows are appended, so copying the same task and domain twice inserts the
                         ' hosts twice.
                         Do While Not ConHostLists.EOF
-                            ConNTFSSAInfo.Execute("Insert into " & StrTableName & "([Domain Name],[Host Name]) values (" & DataAccessHelper.Quotes(ConHostLists("Domain Name").Value) & "," & DataAccessHelper.Quotes(ConHostLists("Host Name").Value) & ")")
+                            ConNTFSSAInfo.Execute("Insert into " & StrTableName & "([Domain Name],[Host Name]) values (" & mGlob.Quotes(ConHostLists("Domain Name").Value) & "," & mGlob.Quotes(ConHostLists("Host Name").Value) & ")")
                             ConHostLists.MoveNext()
                         Loop
                     End If
@@ -210,14 +210,14 @@ ErrHandler:
             ConRecordHostLists = CreateObject("ADODB.Connection")
             ConRecordHostLists.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSSAInfo.src", True))
         Else
-            DataAccessHelper.OpenDBConnectionEx(ConRecordHostLists, ADConnectionManager.GetSQLDBName())
+            mGlob.OpenDBConnectionEx(ConRecordHostLists, ADConnectionManager.GetSQLDBName())
         End If
         If ConRecordHostLists.State Then
             If DataAccessHelper.BackEndDatabase = 0 Then
                 ConHostListsRS = CreateObject("ADODB.Recordset")
-                ConHostListsRS.Open("Select * from tblDomainScanOption Where lcase(TaskName) = " & LCase(DataAccessHelper.Quotes(_taskName)) & " and lcase([Domain Name]) = " & DataAccessHelper.Quotes(LCase(StrDName)) & " and lcase([Report Name]) = " & DataAccessHelper.Quotes(ReportTitle), ConRecordHostLists, 0, 1)
+                ConHostListsRS.Open("Select * from tblDomainScanOption Where lcase(TaskName) = " & LCase(mGlob.Quotes(_taskName)) & " and lcase([Domain Name]) = " & mGlob.Quotes(LCase(StrDName)) & " and lcase([Report Name]) = " & mGlob.Quotes(ReportTitle), ConRecordHostLists, 0, 1)
             Else
-                DataAccessHelper.OpenRecordsetEx(ConRecordHostLists, ConHostListsRS, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "InfotblDomainScanOption] " & "Where LOWER(TaskName) = " & LCase(DataAccessHelper.Quotes(_taskName)) & " and LOWER([Domain Name]) = " & DataAccessHelper.Quotes(LCase(StrDName)) & " and LOWER([Report Name]) = " & DataAccessHelper.Quotes(ReportTitle))
+                mGlob.OpenRecordsetEx(ConRecordHostLists, ConHostListsRS, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "InfotblDomainScanOption] " & "Where LOWER(TaskName) = " & LCase(mGlob.Quotes(_taskName)) & " and LOWER([Domain Name]) = " & mGlob.Quotes(LCase(StrDName)) & " and LOWER([Report Name]) = " & mGlob.Quotes(ReportTitle))
             End If
             If ConHostListsRS.State Then
                 If Not ConHostListsRS.EOF Then

@@ -18,7 +18,7 @@ Partial Friend Class ReportExportForm
                 conn = CreateObject("ADODB.Connection")
                 conn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSSAInfo.src", True))
             Else
-                DataAccessHelper.OpenDBConnectionEx(conn, ADConnectionManager.GetSQLDBName)
+                mGlob.OpenDBConnectionEx(conn, ADConnectionManager.GetSQLDBName)
             End If
             If conn.State Then
                 If DataAccessHelper.BackEndDatabase = 0 Then
@@ -26,12 +26,12 @@ Partial Friend Class ReportExportForm
                     ' Cursor 0 and lock 1 are ADO forward-only and read-only, enough for a single
                     ' read.
                     Call rs.Open("Select [TaskName], [Report Name], [Export], [Export Path], [Export Format], [Print], [Printer] " & _
-                       "from [tblScheduledReports] where taskname=" & DataAccessHelper.Quotes(taskName) & _
+                       "from [tblScheduledReports] where taskname=" & mGlob.Quotes(taskName) & _
                                  " order by [Report Name]", conn, 0, 1)
                 Else
                     ' On SQL Server the table name carries the tables-name prefix plus "Info".
-                    DataAccessHelper.OpenRecordsetEx(conn, rs, "Select [TaskName], [Report Name], [Export], [Export Path], [Export Format], [Print], [Printer] " & _
-                       "from [" & ADConnectionManager.GetSQLTablesName() & "InfotblScheduledReports] where taskname=" & DataAccessHelper.Quotes(taskName) & _
+                    mGlob.OpenRecordsetEx(conn, rs, "Select [TaskName], [Report Name], [Export], [Export Path], [Export Format], [Print], [Printer] " & _
+                       "from [" & ADConnectionManager.GetSQLTablesName() & "InfotblScheduledReports] where taskname=" & mGlob.Quotes(taskName) & _
                                  " order by [Report Name]")
                 End If
                 If rs.State Then
@@ -136,20 +136,20 @@ Partial Friend Class ReportExportForm
             conn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSSAInfo.src", True))
             reportsConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & _dataHandler.DbName("Reports"))
         Else
-            DataAccessHelper.OpenDBConnectionEx(conn, ADConnectionManager.GetSQLDBName)
-            DataAccessHelper.OpenDBConnectionEx(reportsConn, _dataHandler.SingleSQLDbName("Reports"))
+            mGlob.OpenDBConnectionEx(conn, ADConnectionManager.GetSQLDBName)
+            mGlob.OpenDBConnectionEx(reportsConn, _dataHandler.SingleSQLDbName("Reports"))
             tablePrefix = ADConnectionManager.GetSQLTablesName() & "Info"
         End If
         ' Copying needs both the settings database and the reports database open.
         If conn.State And reportsConn.State Then
             Call rsTask.Open("Select * from [" & tablePrefix & "tblAccountsList] " & _
-                                                    "where TaskName = " & DataAccessHelper.Quotes(_taskName) & " and ReportID = " & DataAccessHelper.Quotes(_reportSource("Report Name").value), conn, 0, 1)
+                                                    "where TaskName = " & mGlob.Quotes(_taskName) & " and ReportID = " & mGlob.Quotes(_reportSource("Report Name").value), conn, 0, 1)
             If rsTask.State Then
                 While Not rsTask.EOF
                     ' The target table name joins the prefix, task name and timestamp, so each run
                     ' writes its own table; rows are stamped with _taskName.
                     reportsConn.Execute("Insert into [" & ADConnectionManager.GetSQLTablesName() & _dataHandler.Gstr_TableTaskName & _dataHandler.Gstr_TableTimeStamp & "tblAccountsList] ([TaskName],[ReportID],[ServerName],[Account Name]) " & _
-                       "values (" & DataAccessHelper.Quotes(_taskName) & "," & DataAccessHelper.Quotes(rsTask("ReportID").value) & "," & DataAccessHelper.Quotes(rsTask("ServerName").value) & "," & DataAccessHelper.Quotes(rsTask("Account Name").value) & ")")
+                       "values (" & mGlob.Quotes(_taskName) & "," & mGlob.Quotes(rsTask("ReportID").value) & "," & mGlob.Quotes(rsTask("ServerName").value) & "," & mGlob.Quotes(rsTask("Account Name").value) & ")")
                     rsTask.MoveNext()
                 End While
                 rsTask.Close()

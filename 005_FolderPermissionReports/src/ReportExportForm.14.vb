@@ -25,24 +25,24 @@ Partial Friend Class ReportExportForm
 
         ' The back end is checked again before every close, so each handle is released by the
         ' helper family that opened it.
-        If DataAccessHelper.BackEndDatabase = BE.MDB Then
+        If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
-            sourceConnected = DataAccessHelper.OpenConnection(sourceConnection, mGlob.CurrentPath("NTFSSAInfo.src", True))
-            reportsConnected = DataAccessHelper.OpenConnection(reportsConnection, _dataHandler.DbName("Reports"))
+            sourceConnected = mGlob.OpenConnection(sourceConnection, mGlob.CurrentPath("NTFSSAInfo.src", True))
+            reportsConnected = mGlob.OpenConnection(reportsConnection, _dataHandler.DbName("Reports"))
             ' Only rows for this task and for the current report's "Report Name" are copied. That
             ' name is matched against the ReportID column.
-            sourceRecordsetOpened = DataAccessHelper.OpenRecordSet(sourceRecordset, "SELECT * FROM [tblSharedFoldersList] WHERE TaskName = " & DataAccessHelper.Quotes(_taskName) & " AND ReportID = " & DataAccessHelper.Quotes(_reportSource("Report Name").value), sourceConnection, DataAccessHelper.CursorTypeEnum.adOpenForwardOnly, DataAccessHelper.LockTypeEnum.adLockReadOnly, DataAccessHelper.CursorLocationEnum.adUseClient)
+            sourceRecordsetOpened = mGlob.OpenRecordSet(sourceRecordset, "SELECT * FROM [tblSharedFoldersList] WHERE TaskName = " & mGlob.Quotes(_taskName) & " AND ReportID = " & mGlob.Quotes(_reportSource("Report Name").value), sourceConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
             ' WHERE 1=2 returns no rows. The recordset only supplies the target's columns so
             ' AddNew can append to it.
-            targetRecordsetOpened = DataAccessHelper.OpenRecordSet(targetRecordset, "SELECT * FROM [tblSharedFoldersList] WHERE 1=2", reportsConnection, DataAccessHelper.CursorTypeEnum.adOpenForwardOnly, DataAccessHelper.LockTypeEnum.adLockOptimistic, DataAccessHelper.CursorLocationEnum.adUseServer)
+            targetRecordsetOpened = mGlob.OpenRecordSet(targetRecordset, "SELECT * FROM [tblSharedFoldersList] WHERE 1=2", reportsConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic, mGlob.CursorLocationEnum.adUseServer)
 
         Else
-            sourceConnected = DataAccessHelper.OpenDBConnectionEx(sourceConnection, GetSQLDBName())
-            reportsConnected = DataAccessHelper.OpenDBConnectionEx(reportsConnection, _dataHandler.SingleSQLDbName("Reports"))
-            sourceRecordsetOpened = DataAccessHelper.OpenRecordsetEx(sourceConnection, sourceRecordset, "SELECT * FROM [" & GetSQLTablesName() & "InfotblSharedFoldersList] WHERE TaskName = " & DataAccessHelper.Quotes(_taskName) & " AND ReportID = " & DataAccessHelper.Quotes(_reportSource("Report Name").value))
+            sourceConnected = mGlob.OpenDBConnectionEx(sourceConnection, GetSQLDBName())
+            reportsConnected = mGlob.OpenDBConnectionEx(reportsConnection, _dataHandler.SingleSQLDbName("Reports"))
+            sourceRecordsetOpened = mGlob.OpenRecordsetEx(sourceConnection, sourceRecordset, "SELECT * FROM [" & GetSQLTablesName() & "InfotblSharedFoldersList] WHERE TaskName = " & mGlob.Quotes(_taskName) & " AND ReportID = " & mGlob.Quotes(_reportSource("Report Name").value))
             ' The SQL Server target name joins the table prefix, task name and timestamp parts. A
             ' table with exactly that name must already exist in the reports database.
-            targetRecordsetOpened = DataAccessHelper.OpenRecordsetEx(reportsConnection, targetRecordset, "SELECT * FROM [" & GetSQLTablesName() & _dataHandler.Gstr_TableTaskName & _dataHandler.Gstr_TableTimeStamp & "tblSharedFoldersList] WHERE 1=2")
+            targetRecordsetOpened = mGlob.OpenRecordsetEx(reportsConnection, targetRecordset, "SELECT * FROM [" & GetSQLTablesName() & _dataHandler.Gstr_TableTaskName & _dataHandler.Gstr_TableTimeStamp & "tblSharedFoldersList] WHERE 1=2")
         End If
 
         If sourceConnected = True Then
@@ -65,62 +65,62 @@ Partial Friend Class ReportExportForm
                             targetRecordset.Update()
                             sourceRecordset.MoveNext()
                         Loop
-                        If DataAccessHelper.BackEndDatabase = BE.MDB Then
+                        If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             closeFlag = True
-                            DataAccessHelper.CloseRecordset(targetRecordset, closeFlag)
+                            mGlob.CloseRecordset(targetRecordset, closeFlag)
                         Else
-                            DataAccessHelper.CloseRecordsetEx(targetRecordset)
+                            mGlob.CloseRecordsetEx(targetRecordset)
                         End If
                     End If
-                    If DataAccessHelper.BackEndDatabase = BE.MDB Then
+                    If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         closeFlag = True
-                        DataAccessHelper.CloseRecordset(sourceRecordset, closeFlag)
+                        mGlob.CloseRecordset(sourceRecordset, closeFlag)
                     Else
-                        DataAccessHelper.CloseRecordsetEx(sourceRecordset)
+                        mGlob.CloseRecordsetEx(sourceRecordset)
                     End If
                 End If
-                If DataAccessHelper.BackEndDatabase = BE.MDB Then
-                    DataAccessHelper.CloseConnection(reportsConnection)
+                If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    mGlob.CloseConnection(reportsConnection)
                 Else
-                    DataAccessHelper.CloseDBConnectionEx(reportsConnection)
+                    mGlob.CloseDBConnectionEx(reportsConnection)
                 End If
             End If
-            If DataAccessHelper.BackEndDatabase = BE.MDB Then
-                DataAccessHelper.CloseConnection(sourceConnection)
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                mGlob.CloseConnection(sourceConnection)
             Else
-                DataAccessHelper.CloseDBConnectionEx(sourceConnection)
+                mGlob.CloseDBConnectionEx(sourceConnection)
             End If
         End If
         ' These blocks run whatever the flags above say. A connection or recordset that was opened
         ' while another open failed is still closed here.
         If Not sourceRecordset Is Nothing Then
-            If DataAccessHelper.BackEndDatabase = BE.MDB Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 closeFlag = True
-                DataAccessHelper.CloseRecordset(sourceRecordset, closeFlag)
+                mGlob.CloseRecordset(sourceRecordset, closeFlag)
             Else
-                DataAccessHelper.CloseRecordsetEx(sourceRecordset)
+                mGlob.CloseRecordsetEx(sourceRecordset)
             End If
         End If
         If Not targetRecordset Is Nothing Then
-            If DataAccessHelper.BackEndDatabase = BE.MDB Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 closeFlag = True
-                DataAccessHelper.CloseRecordset(targetRecordset, closeFlag)
+                mGlob.CloseRecordset(targetRecordset, closeFlag)
             Else
-                DataAccessHelper.CloseRecordsetEx(targetRecordset)
+                mGlob.CloseRecordsetEx(targetRecordset)
             End If
         End If
         If Not sourceConnection Is Nothing Then
-            If DataAccessHelper.BackEndDatabase = BE.MDB Then
-                DataAccessHelper.CloseConnection(sourceConnection)
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                mGlob.CloseConnection(sourceConnection)
             Else
-                DataAccessHelper.CloseDBConnectionEx(sourceConnection)
+                mGlob.CloseDBConnectionEx(sourceConnection)
             End If
         End If
         If Not reportsConnection Is Nothing Then
-            If DataAccessHelper.BackEndDatabase = BE.MDB Then
-                DataAccessHelper.CloseConnection(reportsConnection)
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                mGlob.CloseConnection(reportsConnection)
             Else
-                DataAccessHelper.CloseDBConnectionEx(reportsConnection)
+                mGlob.CloseDBConnectionEx(reportsConnection)
             End If
         End If
     End Sub

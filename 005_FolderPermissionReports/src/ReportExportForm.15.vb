@@ -34,30 +34,30 @@ Partial Class ReportExportForm
         ' value of 0 uses OpenConnection/OpenRecordSet/CloseRecordset, and any other value uses
         ' the ...Ex calls.
         If DataAccessHelper.BackEndDatabase = 0 Then
-            isSourceConnected = DataAccessHelper.OpenConnection(sourceConnection, CurrentPath("NTFSSAInfo.src", True))
-            isTargetConnected = DataAccessHelper.OpenConnection(targetConnection, _dataHandler.DbName("Reports"))
+            isSourceConnected = mGlob.OpenConnection(sourceConnection, CurrentPath("NTFSSAInfo.src", True))
+            isTargetConnected = mGlob.OpenConnection(targetConnection, _dataHandler.DbName("Reports"))
 
             ' The "Report Name" value of _reportSource is matched against ReportID. Read-only,
             ' forward-only access is enough because the source is read once, front to back.
-            isSourceOpened = DataAccessHelper.OpenRecordSet(sourceRecordset, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE TaskName = " & DataAccessHelper.Quotes(_taskName) & _
-                            " AND ReportID = " & DataAccessHelper.Quotes(_reportSource("Report Name").value), sourceConnection, DataAccessHelper.CursorTypeEnum.adOpenForwardOnly, DataAccessHelper.LockTypeEnum.adLockReadOnly, DataAccessHelper.CursorLocationEnum.adUseClient)
+            isSourceOpened = mGlob.OpenRecordSet(sourceRecordset, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE TaskName = " & mGlob.Quotes(_taskName) & _
+                            " AND ReportID = " & mGlob.Quotes(_reportSource("Report Name").value), sourceConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
 
             ' WHERE 1=2 returns no rows, so this opens only the table's schema for AddNew.
             ' Optimistic locking with a server cursor lets the appended rows be written back.
-            isTargetOpened = DataAccessHelper.OpenRecordSet(targetRecordset, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE 1=2", targetConnection, DataAccessHelper.CursorTypeEnum.adOpenForwardOnly, DataAccessHelper.LockTypeEnum.adLockOptimistic, DataAccessHelper.CursorLocationEnum.adUseServer)
+            isTargetOpened = mGlob.OpenRecordSet(targetRecordset, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE 1=2", targetConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic, mGlob.CursorLocationEnum.adUseServer)
         Else
-            isSourceConnected = DataAccessHelper.OpenDBConnectionEx(sourceConnection, GetSQLDBName())
-            isTargetConnected = DataAccessHelper.OpenDBConnectionEx(targetConnection, _dataHandler.SingleSQLDbName("Reports"))
+            isSourceConnected = mGlob.OpenDBConnectionEx(sourceConnection, GetSQLDBName())
+            isTargetConnected = mGlob.OpenDBConnectionEx(targetConnection, _dataHandler.SingleSQLDbName("Reports"))
 
             ' The source table name is GetSQLTablesName() followed by "Info" and the base table
             ' name.
-            isSourceOpened = DataAccessHelper.OpenRecordsetEx(sourceConnection, sourceRecordset, "SELECT * FROM [" & GetSQLTablesName() & _
-                              "InfotblFolderPermReportLevelOptions] WHERE TaskName = " & DataAccessHelper.Quotes(_taskName) & _
-                              " AND ReportID = " & DataAccessHelper.Quotes(_reportSource("Report Name").value))
+            isSourceOpened = mGlob.OpenRecordsetEx(sourceConnection, sourceRecordset, "SELECT * FROM [" & GetSQLTablesName() & _
+                              "InfotblFolderPermReportLevelOptions] WHERE TaskName = " & mGlob.Quotes(_taskName) & _
+                              " AND ReportID = " & mGlob.Quotes(_reportSource("Report Name").value))
 
             ' The target table name places the handler's task name and timestamp between the
             ' prefix and the base table name, so the target table differs per task and timestamp.
-            isTargetOpened = DataAccessHelper.OpenRecordsetEx(targetConnection, targetRecordset, "SELECT * FROM [" & GetSQLTablesName() & _dataHandler.Gstr_TableTaskName & _dataHandler.Gstr_TableTimeStamp & "tblFolderPermReportLevelOptions] WHERE 1=2")
+            isTargetOpened = mGlob.OpenRecordsetEx(targetConnection, targetRecordset, "SELECT * FROM [" & GetSQLTablesName() & _dataHandler.Gstr_TableTaskName & _dataHandler.Gstr_TableTimeStamp & "tblFolderPermReportLevelOptions] WHERE 1=2")
         End If
 
         If isSourceConnected = True Then
@@ -102,47 +102,47 @@ Partial Class ReportExportForm
                             sourceRecordset.MoveNext()
                         End While
                         If DataAccessHelper.BackEndDatabase = 0 Then
-                            DataAccessHelper.CloseRecordset(targetRecordset, True)
+                            mGlob.CloseRecordset(targetRecordset, True)
                         Else
-                            DataAccessHelper.CloseRecordsetEx(targetRecordset)
+                            mGlob.CloseRecordsetEx(targetRecordset)
                         End If
                     End If
 
                     If DataAccessHelper.BackEndDatabase = 0 Then
-                        DataAccessHelper.CloseRecordset(sourceRecordset, True)
+                        mGlob.CloseRecordset(sourceRecordset, True)
                     Else
-                        DataAccessHelper.CloseRecordsetEx(sourceRecordset)
+                        mGlob.CloseRecordsetEx(sourceRecordset)
                     End If
                 End If
 
                 ' The target connection is closed here only when both connections opened.
                 If DataAccessHelper.BackEndDatabase = 0 Then
-                    DataAccessHelper.CloseConnection(targetConnection)
+                    mGlob.CloseConnection(targetConnection)
                 Else
-                    DataAccessHelper.CloseDBConnectionEx(targetConnection)
+                    mGlob.CloseDBConnectionEx(targetConnection)
                 End If
             End If
 
             If DataAccessHelper.BackEndDatabase = 0 Then
-                DataAccessHelper.CloseConnection(sourceConnection)
+                mGlob.CloseConnection(sourceConnection)
             Else
-                DataAccessHelper.CloseDBConnectionEx(sourceConnection)
+                mGlob.CloseDBConnectionEx(sourceConnection)
             End If
         End If
 
         If sourceRecordset IsNot Nothing Then
             If DataAccessHelper.BackEndDatabase = 0 Then
-                DataAccessHelper.CloseRecordset(targetRecordset, True)
+                mGlob.CloseRecordset(targetRecordset, True)
             Else
-                DataAccessHelper.CloseRecordsetEx(targetRecordset)
+                mGlob.CloseRecordsetEx(targetRecordset)
             End If
         End If
 
         If targetRecordset IsNot Nothing Then
             If DataAccessHelper.BackEndDatabase = 0 Then
-                DataAccessHelper.CloseRecordset(sourceRecordset, True)
+                mGlob.CloseRecordset(sourceRecordset, True)
             Else
-                DataAccessHelper.CloseRecordsetEx(sourceRecordset)
+                mGlob.CloseRecordsetEx(sourceRecordset)
             End If
         End If
 
@@ -150,17 +150,17 @@ Partial Class ReportExportForm
         ' second close call.
         If sourceConnection IsNot Nothing Then
             If DataAccessHelper.BackEndDatabase = 0 Then
-                DataAccessHelper.CloseConnection(sourceConnection)
+                mGlob.CloseConnection(sourceConnection)
             Else
-                DataAccessHelper.CloseDBConnectionEx(sourceConnection)
+                mGlob.CloseDBConnectionEx(sourceConnection)
             End If
         End If
 
         If targetConnection IsNot Nothing Then
             If DataAccessHelper.BackEndDatabase = 0 Then
-                DataAccessHelper.CloseConnection(targetConnection)
+                mGlob.CloseConnection(targetConnection)
             Else
-                DataAccessHelper.CloseDBConnectionEx(targetConnection)
+                mGlob.CloseDBConnectionEx(targetConnection)
             End If
         End If
     End Sub

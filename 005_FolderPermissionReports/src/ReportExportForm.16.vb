@@ -52,7 +52,7 @@ Partial Friend Class ReportExportForm
                 Else
                     ' The table name is the SQL tables name, then strTablePrefix, then
                     ' tblSharedFoldersList.
-                    OpenRecordsetEx_WithLocation(objCon, objRS, "Select [Folder Path] from [" & ADConnectionManager.GetSQLTablesName() & strTablePrefix & "tblSharedFoldersList] where [ReportID] = " & Quotes(strReportID) & " And [TaskName] = " & Quotes(strTaskName), DataAccessHelper.CursorLocationEnum.adUseClient)
+                    OpenRecordsetEx_WithLocation(objCon, objRS, "Select [Folder Path] from [" & ADConnectionManager.GetSQLTablesName() & strTablePrefix & "tblSharedFoldersList] where [ReportID] = " & Quotes(strReportID) & " And [TaskName] = " & Quotes(strTaskName), mGlob.CursorLocationEnum.adUseClient)
                 End If
                 If objRS.State Then
                     If Not objRS.EOF Then
@@ -204,7 +204,7 @@ Partial Friend Class ReportExportForm
                     objCon.execute(strSQLString, , 128S)
 
                     'Open recordset for  table.
-                    If OpenRecordSet(objRS, "SELECT * FROM [tblPermissions] WHERE 1=2", objCon, DataAccessHelper.CursorTypeEnum.adOpenForwardOnly, DataAccessHelper.LockTypeEnum.adLockOptimistic, DataAccessHelper.CursorLocationEnum.adUseServer) = True Then
+                    If OpenRecordSet(objRS, "SELECT * FROM [tblPermissions] WHERE 1=2", objCon, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic, mGlob.CursorLocationEnum.adUseServer) = True Then
                         'Boucler le contenu DataGridView .....
                         For j = 0 To objGrid.RowCount - 1
                             ' Err is cleared for each row so that the check after Update only sees

@@ -237,7 +237,7 @@ ErrHand:
         Dim strStandardrepcategory As String = String.Empty
         Try
             ' The settings file must exist before ReadXml below, which fails on a missing file.
-            CreateSettingsFileIfMissing(ApplicationPath("NTFSAUDITOREXPORTSETTINGS.XML"))
+            CreateSettingsFileIfMissing(mGlob.CurrentPath("NTFSAUDITOREXPORTSETTINGS.XML"))
             ' Columns are added in this order so that row(0) to row(4) map to ArchiveName,
             ' ServerReportName, ExportPath, ReportName and ReportCategory.
             If Not arkive.Columns.Contains("ArchiveName") Then
@@ -269,7 +269,7 @@ ErrHand:
             row(4) = strcategory.ToString()
             arkive.Rows.Add(row)
             row = Nothing
-            arkhivedataset.ReadXml(ApplicationPath("NTFSAUDITOREXPORTSETTINGS.XML"))
+            arkhivedataset.ReadXml(mGlob.CurrentPath("NTFSAUDITOREXPORTSETTINGS.XML"))
             arkhivedataset.AcceptChanges()
             ' A freshly created file has no exportdetails table, so the table is added whole.
             ' Otherwise Merge appends the row, because the table has no primary key to match on.
@@ -279,7 +279,7 @@ ErrHand:
                 arkhivedataset.Merge(arkive)
             End If
             ' The whole file is rewritten with the loaded rows plus the new row.
-            arkhivedataset.WriteXml(ApplicationPath("NTFSAUDITOREXPORTSETTINGS.XML"))
+            arkhivedataset.WriteXml(mGlob.CurrentPath("NTFSAUDITOREXPORTSETTINGS.XML"))
         Catch ex As Exception
             WriteToLogFile(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), Err.Number, Err.Description, "Schedule", "CreateXML File", "")
         Finally
@@ -351,7 +351,7 @@ ErrHand:
         Try
             GetRootCategory_For_StandardReports(AstrReportName.ToString(), strStandardrepcategory)
             GetCategoryForReports(strStandardrepcategory.ToString(), strcategory)
-            If OpenConnection(L_objConnArkivehive, ApplicationPath("Archive.src")) Then
+            If OpenConnection(L_objConnArkivehive, mGlob.CurrentPath("Archive.src")) Then
                 strQryTrackTbl = "Select * from [tblArchiveHistory]"
                 ' Optimistic locking is needed because a read-only lock would reject AddNew and
                 ' Update.

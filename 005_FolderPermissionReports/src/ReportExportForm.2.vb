@@ -20,7 +20,7 @@ Partial Friend Class ReportExportForm
         Dim intPrint As Short
         Dim lrprts As NTFSAuditorManager.Reports
         Dim Tmpstr_ExportPath As String
-        Dim log As DatabaseHelper.ComputerListOptions
+        Dim log As mVariables.ScanProfileTypeEnum
         Dim strEmailTO As String = ""
         Dim objDataHandler As NTFSAuditorManager.DataHandler = _dataHandler
 
@@ -42,9 +42,9 @@ Partial Friend Class ReportExportForm
             MkDir(.Gstr_ExportPath)
         End With
 
-        DatabaseHelper.ReportExportPath = objDataHandler.Gstr_ExportPath
+        DataAccessHelper.ReportExportPath = objDataHandler.Gstr_ExportPath
 
-        If (ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DatabaseType.MSAccess) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             objDataHandler.CheckDb("Reports")
         Else
             ' Check Table Existence
@@ -59,11 +59,11 @@ Partial Friend Class ReportExportForm
 
             ' Set the Back end database,
             ' This will be used by scheduled reports 
-            ADConnectionManager.BackEndDatabase = DatabaseHelper.BackEndDatabase
-            ADConnectionManager.SQLServerName = DatabaseHelper.SQLServerName
-            ADConnectionManager.SQLServerUserName = DatabaseHelper.SQLServerUserName
-            ADConnectionManager.SQLServerUserPassword = DatabaseHelper.SQLServerUserPassword
-            ADConnectionManager.CurrentAuthMode = DatabaseHelper.CurrentAuthMode
+            ADConnectionManager.BackEndDatabase = DataAccessHelper.BackEndDatabase
+            ADConnectionManager.SQLServerName = DataAccessHelper.SQLServerName
+            ADConnectionManager.SQLServerUserName = DataAccessHelper.SQLServerUserName
+            ADConnectionManager.SQLServerUserPassword = DataAccessHelper.SQLServerUserPassword
+            ADConnectionManager.CurrentAuthMode = DataAccessHelper.CurrentAuthMode
 
             ' Create validator info object
             ValidatorInfo = New NTFSSecurityManagementSuiteCommon.ValidatorStreamInfo
@@ -92,12 +92,12 @@ Partial Friend Class ReportExportForm
             Else
                 _printerName = ""
             End If
-            intPrint = DatabaseHelper.GetReportHostInputOption(IIf((DatabaseHelper.BackEndDatabase = NTFSSecurityManagementSuiteCommon.DatabaseType.MSAccess), NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAInfo.src", True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), _reportSource("Report Name").value, _taskName, strEmailTO, log)
+            intPrint = DataAccessHelper.GetReportHostInputOption(IIf((DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess), NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAInfo.src", True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), _reportSource("Report Name").value, _taskName, strEmailTO, log)
             ' A value other than 0 or 1 skips the report, but its .ark cleanup and log still run.
             If intPrint = 0 Then
                 Call ExportReport(_reportSource("Email").value, _reportSource("Email Format").value, _reportSource("To Address").value, _reportSource("From Address").value, _reportSource("Mail Subject").value, _reportSource("Mail Body").value, _reportSource("SMTP Server").value, _reportSource("Is Zip").value)
             ElseIf intPrint = 1 Then
-                Call ExecuteReportTask(_reportSource("Email").value, _reportSource("Email Format").value, _reportSource("To Address").value, _reportSource("From Address").value, _reportSource("Mail Subject").value, _reportSource("Mail Body").value, _reportSource("SMTP Server").value, _reportSource("Is Zip").value, strEmailTO, log, DatabaseHelper.InputOptionSource.HostInputOptionFromScanProfile)
+                Call ExecuteReportTask(_reportSource("Email").value, _reportSource("Email Format").value, _reportSource("To Address").value, _reportSource("From Address").value, _reportSource("Mail Subject").value, _reportSource("Mail Body").value, _reportSource("SMTP Server").value, _reportSource("Is Zip").value, strEmailTO, log, mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile)
             End If
 
             ' If there are no .ark files, Kill fails and the error is ignored.

@@ -57,7 +57,7 @@ Partial Friend Class ReportExportForm
                     SE = New Pelvera.ReportServices.ScheduleExporter("NTFS Security Auditor", "NTFSSecurityAuditor", "4.1.3", ExportPath, mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), LngCount, ReportName, Now.ToString, ExportType, sqlformat, FilteredDict, lngTotalUnits, Me.ReportGrid.ColumnCount, mGlob.gstrLicenseType)
                     ' With an Access back end the export is done from the MDB and Exit Try skips
                     ' the SQL branch. Finally still runs.
-                    If ADConnectionManager.BackEndDatabase = Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         SE.ScheduleReportExportMDB(sqlformat, DatabasePath, SQLStatement)
                         SE.EndCustomExportprocess(sqlformat, String.Empty)
                         Exit Try
@@ -85,7 +85,7 @@ Partial Friend Class ReportExportForm
                     ' Only the full version exports straight from the query with no row cap. Other
                     ' versions go through a DataSet that is capped at the licensed units.
                     If Not LngCount Then
-                        Call _sqlExporter.ExportTOSQLInScheduleMode(_dataHandler.GStr_FileName, SQLStatement, SQLExportTimeStamp)
+                        Call _sqlExporter.ExportTOSQLInScheduleMode(_dataHandler.GStr_FileName, SQLStatement, SQLExportTimeStamp, _taskName)
                     Else
                         OpenSQLConnection(connsql, DatabasePath)
 
@@ -108,7 +108,7 @@ Partial Friend Class ReportExportForm
                     End If
                     _sqlExporter = Nothing
                 Else
-                    SE.ScheduleReportExportSQL(sqlformat, SQLStatement, ADConnectionManager.GetSQLDBName, ADConnectionManager.SQLServerName, CType(ADConnectionManager.CurrentAuthMode, Pelvera.ReportServices.mGlob.AuthenticationMode), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword)
+                    SE.ScheduleReportExportSQL(sqlformat, SQLStatement, ADConnectionManager.GetSQLDBName, ADConnectionManager.SQLServerName, CType(ADConnectionManager.CurrentAuthMode, mGlob.AuthenticationMode), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword)
                     SE.EndCustomExportprocess(sqlformat, String.Empty)
 
                 End If
@@ -170,7 +170,7 @@ Partial Friend Class ReportExportForm
         Dim rptObj As Reports
         Dim adoRs As Object = Nothing
         Try
-            If BackEndDatabase = Access Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 adoConn = CreateObject("ADODB.Connection")
                 adoConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSSAInfo.src", True))
             Else
@@ -178,7 +178,7 @@ Partial Friend Class ReportExportForm
             End If
             ' ADO State is nonzero only when the object is open.
             If adoConn.State Then
-                If BackEndDatabase = Access Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     adoRs = CreateObject("ADODB.Recordset")
                     ' Cursor type 0 and lock type 1 are ADO's forward-only and read-only settings.
                     ' The rows are only read once.
@@ -285,7 +285,7 @@ Partial Friend Class ReportExportForm
 
                 ' Leftover .ark files are removed only for Access. Under Resume Next, having no
                 ' matching file is ignored.
-                If BackEndDatabase = Access Then Kill(.GStr_Path & "*.ark")
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then Kill(.GStr_Path & "*.ark")
                 ValidatorInfo.TaskEndTime = DateTime.Now.ToLocalTime.ToString
                 ValidatorInfo.OpenStream.WriteLine("Ended at: " & ValidatorInfo.TaskEndTime)
                 ValidatorInfo.OpenStream.WriteLine("Total Time Elapsed: " & ValidatorInfo.GetTotalTimeElapsed)

@@ -27,24 +27,24 @@ Partial Friend Class ReportExportForm
 
         If DataAccessHelper.BackEndDatabase = 0 Then
             strCurPath = "NTFSSAInfo.src"
-            isSourceConnected = DataAccessHelper.OpenConnection(DBConnection, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(strCurPath, True))
-            isTargetConnected = DataAccessHelper.OpenConnection(DBConnection1, _dataHandler.DbName("Vulnerabilities"))
+            isSourceConnected = mGlob.OpenConnection(DBConnection, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(strCurPath, True))
+            isTargetConnected = mGlob.OpenConnection(DBConnection1, _dataHandler.DbName("Vulnerabilities"))
             ' The source is read once, front to back, so a forward-only, read-only, client-side
             ' recordset is enough. ReportID is matched against the "Report Name" field of
             ' _reportSource.
-            rtReportOpen = DataAccessHelper.OpenRecordSet(rtReport, "SELECT * FROM [tblFolderPermSpecificLevels] WHERE TaskName = " & DataAccessHelper.Quotes(_taskName) & " AND ReportID = " & DataAccessHelper.Quotes(_reportSource("Report Name").value), DBConnection, DataAccessHelper.CursorTypeEnum.adOpenForwardOnly, DataAccessHelper.LockTypeEnum.adLockReadOnly, DataAccessHelper.CursorLocationEnum.adUseClient)
+            rtReportOpen = mGlob.OpenRecordSet(rtReport, "SELECT * FROM [tblFolderPermSpecificLevels] WHERE TaskName = " & mGlob.Quotes(_taskName) & " AND ReportID = " & mGlob.Quotes(_reportSource("Report Name").value), DBConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
             ' WHERE 1=2 matches no rows, so this opens an empty, updatable recordset that carries
             ' the table's columns for AddNew without loading existing rows.
-            rstInfoClone = DataAccessHelper.OpenRecordSet(rstInfo, "SELECT * FROM [tblVulnerabilitiesFolderLevels] WHERE 1=2", DBConnection1, DataAccessHelper.CursorTypeEnum.adOpenForwardOnly, DataAccessHelper.LockTypeEnum.adLockOptimistic, DataAccessHelper.CursorLocationEnum.adUseServer)
+            rstInfoClone = mGlob.OpenRecordSet(rstInfo, "SELECT * FROM [tblVulnerabilitiesFolderLevels] WHERE 1=2", DBConnection1, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic, mGlob.CursorLocationEnum.adUseServer)
         Else
-            isSourceConnected = DataAccessHelper.OpenDBConnectionEx(DBConnection, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName())
-            isTargetConnected = DataAccessHelper.OpenDBConnectionEx(DBConnection1, _dataHandler.SingleSQLDbName("Vulnerabilities"))
+            isSourceConnected = mGlob.OpenDBConnectionEx(DBConnection, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName())
+            isTargetConnected = mGlob.OpenDBConnectionEx(DBConnection1, _dataHandler.SingleSQLDbName("Vulnerabilities"))
             ' On SQL Server every table name starts with GetSQLTablesName(), and the source table
             ' puts "Info" before its base name.
-            rtReportOpen = DataAccessHelper.OpenRecordsetEx(DBConnection, rtReport, "SELECT * FROM [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "InfotblFolderPermSpecificLevels] WHERE TaskName = " & DataAccessHelper.Quotes(_taskName) & " AND ReportID = " & DataAccessHelper.Quotes(_reportSource("Report Name").value))
+            rtReportOpen = mGlob.OpenRecordsetEx(DBConnection, rtReport, "SELECT * FROM [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "InfotblFolderPermSpecificLevels] WHERE TaskName = " & mGlob.Quotes(_taskName) & " AND ReportID = " & mGlob.Quotes(_reportSource("Report Name").value))
             ' The target name joins the tables prefix, Gstr_TableTaskName, Gstr_TableTimeStamp and
             ' the base name, in that order.
-            rstInfoClone = DataAccessHelper.OpenRecordsetEx(DBConnection1, rstInfo, "SELECT * FROM [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & _dataHandler.Gstr_TableTaskName & _dataHandler.Gstr_TableTimeStamp & "tblVulnerabilitiesFolderLevels] WHERE 1=2")
+            rstInfoClone = mGlob.OpenRecordsetEx(DBConnection1, rstInfo, "SELECT * FROM [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & _dataHandler.Gstr_TableTaskName & _dataHandler.Gstr_TableTimeStamp & "tblVulnerabilitiesFolderLevels] WHERE 1=2")
         End If
 
 
@@ -80,58 +80,58 @@ Partial Friend Class ReportExportForm
                         ' CloseRecordset with True for the file database, CloseRecordsetEx for SQL
                         ' Server.
                         If DataAccessHelper.BackEndDatabase = 0 Then
-                            DataAccessHelper.CloseRecordset(rstInfo, True)
+                            mGlob.CloseRecordset(rstInfo, True)
                         Else
-                            DataAccessHelper.CloseRecordsetEx(rstInfo)
+                            mGlob.CloseRecordsetEx(rstInfo)
                         End If
                     End If
                     If DataAccessHelper.BackEndDatabase = 0 Then
-                        DataAccessHelper.CloseRecordset(rtReport, True)
+                        mGlob.CloseRecordset(rtReport, True)
                     Else
-                        DataAccessHelper.CloseRecordsetEx(rtReport)
+                        mGlob.CloseRecordsetEx(rtReport)
                     End If
                 End If
                 If DataAccessHelper.BackEndDatabase = 0 Then
-                    DataAccessHelper.CloseConnection(DBConnection1)
+                    mGlob.CloseConnection(DBConnection1)
                 Else
-                    DataAccessHelper.CloseDBConnectionEx(DBConnection1)
+                    mGlob.CloseDBConnectionEx(DBConnection1)
                 End If
             End If
             If DataAccessHelper.BackEndDatabase = 0 Then
-                DataAccessHelper.CloseConnection(DBConnection)
+                mGlob.CloseConnection(DBConnection)
             Else
-                DataAccessHelper.CloseDBConnectionEx(DBConnection)
+                mGlob.CloseDBConnectionEx(DBConnection)
             End If
         End If
         ' This cleanup runs on every path, including when a connection or recordset failed to
         ' open, so anything left assigned is still passed to a close helper.
         If rtReport IsNot Nothing Then
             If DataAccessHelper.BackEndDatabase = 0 Then
-                DataAccessHelper.CloseRecordset(rstInfo, True)
+                mGlob.CloseRecordset(rstInfo, True)
             Else
-                DataAccessHelper.CloseRecordsetEx(rstInfo)
+                mGlob.CloseRecordsetEx(rstInfo)
             End If
 
         End If
         If rstInfo IsNot Nothing Then
             If DataAccessHelper.BackEndDatabase = 0 Then
-                DataAccessHelper.CloseRecordset(rtReport, True)
+                mGlob.CloseRecordset(rtReport, True)
             Else
-                DataAccessHelper.CloseRecordsetEx(rtReport)
+                mGlob.CloseRecordsetEx(rtReport)
             End If
         End If
         If DBConnection IsNot Nothing Then
             If DataAccessHelper.BackEndDatabase = 0 Then
-                DataAccessHelper.CloseConnection(DBConnection)
+                mGlob.CloseConnection(DBConnection)
             Else
-                DataAccessHelper.CloseDBConnectionEx(DBConnection)
+                mGlob.CloseDBConnectionEx(DBConnection)
             End If
         End If
         If DBConnection1 IsNot Nothing Then
             If DataAccessHelper.BackEndDatabase = 0 Then
-                DataAccessHelper.CloseConnection(DBConnection1)
+                mGlob.CloseConnection(DBConnection1)
             Else
-                DataAccessHelper.CloseDBConnectionEx(DBConnection1)
+                mGlob.CloseDBConnectionEx(DBConnection1)
             End If
         End If
 
@@ -160,18 +160,18 @@ Partial Friend Class ReportExportForm
 
         If DataAccessHelper.BackEndDatabase = 0 Then
             strCurPath = "NTFSSAInfo.src"
-            isSourceConnected = DataAccessHelper.OpenConnection(DBConnection, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(strCurPath, True))
+            isSourceConnected = mGlob.OpenConnection(DBConnection, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(strCurPath, True))
             ' The target here is the "Reports" database rather than "Vulnerabilities".
-            isTargetConnected = DataAccessHelper.OpenConnection(DBConnection1, _dataHandler.DbName("Reports"))
-            rtReportOpen = DataAccessHelper.OpenRecordSet(rtReport, "SELECT * FROM [tblFolderPermSpecificLevels] WHERE TaskName = " & DataAccessHelper.Quotes(_taskName) & " AND ReportID = " & DataAccessHelper.Quotes(_reportSource("Report Name").value), DBConnection, DataAccessHelper.CursorTypeEnum.adOpenForwardOnly, DataAccessHelper.LockTypeEnum.adLockReadOnly, DataAccessHelper.CursorLocationEnum.adUseClient)
-            rstInfoClone = DataAccessHelper.OpenRecordSet(rstInfo, "SELECT * FROM [tblFolderLevelsBR] WHERE 1=2", DBConnection1, DataAccessHelper.CursorTypeEnum.adOpenForwardOnly, DataAccessHelper.LockTypeEnum.adLockOptimistic, DataAccessHelper.CursorLocationEnum.adUseServer)
+            isTargetConnected = mGlob.OpenConnection(DBConnection1, _dataHandler.DbName("Reports"))
+            rtReportOpen = mGlob.OpenRecordSet(rtReport, "SELECT * FROM [tblFolderPermSpecificLevels] WHERE TaskName = " & mGlob.Quotes(_taskName) & " AND ReportID = " & mGlob.Quotes(_reportSource("Report Name").value), DBConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
+            rstInfoClone = mGlob.OpenRecordSet(rstInfo, "SELECT * FROM [tblFolderLevelsBR] WHERE 1=2", DBConnection1, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic, mGlob.CursorLocationEnum.adUseServer)
         Else
-            isSourceConnected = DataAccessHelper.OpenDBConnectionEx(DBConnection, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName())
-            isTargetConnected = DataAccessHelper.OpenDBConnectionEx(DBConnection1, _dataHandler.SingleSQLDbName("Reports"))
-            rtReportOpen = DataAccessHelper.OpenRecordsetEx(DBConnection, rtReport, "SELECT * FROM [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "InfotblFolderPermSpecificLevels] WHERE TaskName = " & DataAccessHelper.Quotes(_taskName) & " AND ReportID = " & DataAccessHelper.Quotes(_reportSource("Report Name").value))
+            isSourceConnected = mGlob.OpenDBConnectionEx(DBConnection, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName())
+            isTargetConnected = mGlob.OpenDBConnectionEx(DBConnection1, _dataHandler.SingleSQLDbName("Reports"))
+            rtReportOpen = mGlob.OpenRecordsetEx(DBConnection, rtReport, "SELECT * FROM [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "InfotblFolderPermSpecificLevels] WHERE TaskName = " & mGlob.Quotes(_taskName) & " AND ReportID = " & mGlob.Quotes(_reportSource("Report Name").value))
             ' The name is built in the same order as the vulnerabilities table, with
             ' tblFolderLevelsBR as the base name.
-            rstInfoClone = DataAccessHelper.OpenRecordsetEx(DBConnection1, rstInfo, "SELECT * FROM [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & _dataHandler.Gstr_TableTaskName & _dataHandler.Gstr_TableTimeStamp & "tblFolderLevelsBR] WHERE 1=2")
+            rstInfoClone = mGlob.OpenRecordsetEx(DBConnection1, rstInfo, "SELECT * FROM [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & _dataHandler.Gstr_TableTaskName & _dataHandler.Gstr_TableTimeStamp & "tblFolderLevelsBR] WHERE 1=2")
         End If
 
 
@@ -194,56 +194,56 @@ Partial Friend Class ReportExportForm
                             rtReport.MoveNext()
                         End While
                         If DataAccessHelper.BackEndDatabase = 0 Then
-                            DataAccessHelper.CloseRecordset(rstInfo, True)
+                            mGlob.CloseRecordset(rstInfo, True)
                         Else
-                            DataAccessHelper.CloseRecordsetEx(rstInfo)
+                            mGlob.CloseRecordsetEx(rstInfo)
                         End If
                     End If
                     If DataAccessHelper.BackEndDatabase = 0 Then
-                        DataAccessHelper.CloseRecordset(rtReport, True)
+                        mGlob.CloseRecordset(rtReport, True)
                     Else
-                        DataAccessHelper.CloseRecordsetEx(rtReport)
+                        mGlob.CloseRecordsetEx(rtReport)
                     End If
                 End If
                 If DataAccessHelper.BackEndDatabase = 0 Then
-                    DataAccessHelper.CloseConnection(DBConnection1)
+                    mGlob.CloseConnection(DBConnection1)
                 Else
-                    DataAccessHelper.CloseDBConnectionEx(DBConnection1)
+                    mGlob.CloseDBConnectionEx(DBConnection1)
                 End If
             End If
             If DataAccessHelper.BackEndDatabase = 0 Then
-                DataAccessHelper.CloseConnection(DBConnection)
+                mGlob.CloseConnection(DBConnection)
             Else
-                DataAccessHelper.CloseDBConnectionEx(DBConnection)
+                mGlob.CloseDBConnectionEx(DBConnection)
             End If
         End If
         If rtReport IsNot Nothing Then
             If DataAccessHelper.BackEndDatabase = 0 Then
-                DataAccessHelper.CloseRecordset(rstInfo, True)
+                mGlob.CloseRecordset(rstInfo, True)
             Else
-                DataAccessHelper.CloseRecordsetEx(rstInfo)
+                mGlob.CloseRecordsetEx(rstInfo)
             End If
 
         End If
         If rstInfo IsNot Nothing Then
             If DataAccessHelper.BackEndDatabase = 0 Then
-                DataAccessHelper.CloseRecordset(rtReport, True)
+                mGlob.CloseRecordset(rtReport, True)
             Else
-                DataAccessHelper.CloseRecordsetEx(rtReport)
+                mGlob.CloseRecordsetEx(rtReport)
             End If
         End If
         If DBConnection IsNot Nothing Then
             If DataAccessHelper.BackEndDatabase = 0 Then
-                DataAccessHelper.CloseConnection(DBConnection)
+                mGlob.CloseConnection(DBConnection)
             Else
-                DataAccessHelper.CloseDBConnectionEx(DBConnection)
+                mGlob.CloseDBConnectionEx(DBConnection)
             End If
         End If
         If DBConnection1 IsNot Nothing Then
             If DataAccessHelper.BackEndDatabase = 0 Then
-                DataAccessHelper.CloseConnection(DBConnection1)
+                mGlob.CloseConnection(DBConnection1)
             Else
-                DataAccessHelper.CloseDBConnectionEx(DBConnection1)
+                mGlob.CloseDBConnectionEx(DBConnection1)
             End If
         End If
 

@@ -19,12 +19,12 @@ Partial Friend Class ReportExportForm
 		' it becomes the tables prefix plus "Info", which is prefixed to "tblAccountsList".
 		Dim sSQLTablesName As String = String.Empty
 		
-		If DataAccessHelper.BackEndDatabase = SQLBackEnd.JETBackEnd Then
+		If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 			cnInfo.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAInfo.src", True))
 			cnVulnerabilitiesDb.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & _dataHandler.DbName("Vulnerabilities"))
 		Else
-			DataAccessHelper.OpenDBConnectionEx(cnInfo, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName)
-			DataAccessHelper.OpenDBConnectionEx(cnVulnerabilitiesDb, _dataHandler.SingleSQLDbName("Vulnerabilities"))
+			mGlob.OpenDBConnectionEx(cnInfo, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName)
+			mGlob.OpenDBConnectionEx(cnVulnerabilitiesDb, _dataHandler.SingleSQLDbName("Vulnerabilities"))
 			sSQLTablesName = NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName & "Info"
 		End If
 		
@@ -32,12 +32,12 @@ Partial Friend Class ReportExportForm
 		' And 1 = 1 and the copy runs.
 		If cnInfo.State And cnVulnerabilitiesDb.State Then
 			'Get the Account object of the selected Report Name from the tblAccountsList table to inseart into the Report Table.
-			rsAccountsList.Open("Select * from [" & sSQLTablesName & "tblAccountsList] where TaskName = " & DataAccessHelper.Quotes(_taskName) & " and ReportID = " & DataAccessHelper.Quotes(_reportSource("Report Name").value), cnInfo, 0, 1)
+			rsAccountsList.Open("Select * from [" & sSQLTablesName & "tblAccountsList] where TaskName = " & mGlob.Quotes(_taskName) & " and ReportID = " & mGlob.Quotes(_reportSource("Report Name").value), cnInfo, 0, 1)
 			If rsAccountsList.State Then
 				While Not rsAccountsList.EOF
 					' The target table name is the tables prefix, then the task name, then the
 					' timestamp, then "tblAccountsList". Each source row becomes one Insert.
-					cnVulnerabilitiesDb.Execute("Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName & _dataHandler.Gstr_TableTaskName & _dataHandler.Gstr_TableTimeStamp & "tblAccountsList] ([TaskName],[ReportID],[ServerName],[Account Name]) values (" & DataAccessHelper.Quotes(_taskName) & "," & DataAccessHelper.Quotes(rsAccountsList("ReportID").value) & "," & DataAccessHelper.Quotes(rsAccountsList("ServerName").value) & "," & DataAccessHelper.Quotes(rsAccountsList("Account Name").value) & ")")
+					cnVulnerabilitiesDb.Execute("Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName & _dataHandler.Gstr_TableTaskName & _dataHandler.Gstr_TableTimeStamp & "tblAccountsList] ([TaskName],[ReportID],[ServerName],[Account Name]) values (" & mGlob.Quotes(_taskName) & "," & mGlob.Quotes(rsAccountsList("ReportID").value) & "," & mGlob.Quotes(rsAccountsList("ServerName").value) & "," & mGlob.Quotes(rsAccountsList("Account Name").value) & ")")
 					rsAccountsList.MoveNext()
 				End While
 				rsAccountsList.Close()
@@ -74,20 +74,20 @@ Partial Friend Class ReportExportForm
 		bConnectionVulnerabilitiesDB = False
 		Dim bOpenRecordSet As Boolean = False
 		Dim bCloseRecordset As Boolean = False
-		If DataAccessHelper.BackEndDatabase = SQLBackEnd.JETBackEnd Then
+		If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 			' bConnectionVulnerabilitiesDB holds the result of opening cnInfo. bInvalidRegValue
 			' holds the result of opening cnVulnerabilitiesDb.
-			bConnectionVulnerabilitiesDB = DataAccessHelper.OpenConnection(cnInfo, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAInfo.src", True))
-			bInvalidRegValue = DataAccessHelper.OpenConnection(cnVulnerabilitiesDb, _dataHandler.DbName("Vulnerabilities"))
-			bOpenRecordSet = DataAccessHelper.OpenRecordSet(rsVulnerabilitiesReport, "SELECT * FROM [tblSharedFoldersList] WHERE TaskName = " & DataAccessHelper.Quotes(_taskName) & " AND ReportID = " & DataAccessHelper.Quotes(_reportSource("Report Name").value), cnInfo, DataAccessHelper.CursorTypeEnum.adOpenForwardOnly, DataAccessHelper.LockTypeEnum.adLockReadOnly, DataAccessHelper.CursorLocationEnum.adUseClient)
+			bConnectionVulnerabilitiesDB = mGlob.OpenConnection(cnInfo, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAInfo.src", True))
+			bInvalidRegValue = mGlob.OpenConnection(cnVulnerabilitiesDb, _dataHandler.DbName("Vulnerabilities"))
+			bOpenRecordSet = mGlob.OpenRecordSet(rsVulnerabilitiesReport, "SELECT * FROM [tblSharedFoldersList] WHERE TaskName = " & mGlob.Quotes(_taskName) & " AND ReportID = " & mGlob.Quotes(_reportSource("Report Name").value), cnInfo, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
 			' WHERE 1=2 returns no rows. It gives an updatable, empty recordset with the target's
 			' columns, used only for AddNew.
-			bCloseRecordset = DataAccessHelper.OpenRecordSet(rsSnapInfo, "SELECT * FROM [tblSharedFoldersList] WHERE 1=2", cnVulnerabilitiesDb, DataAccessHelper.CursorTypeEnum.adOpenForwardOnly, DataAccessHelper.LockTypeEnum.adLockOptimistic, DataAccessHelper.CursorLocationEnum.adUseServer)
+			bCloseRecordset = mGlob.OpenRecordSet(rsSnapInfo, "SELECT * FROM [tblSharedFoldersList] WHERE 1=2", cnVulnerabilitiesDb, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic, mGlob.CursorLocationEnum.adUseServer)
 		Else
-			bConnectionVulnerabilitiesDB = DataAccessHelper.OpenDBConnectionEx(cnInfo, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName)
-			bInvalidRegValue = DataAccessHelper.OpenDBConnectionEx(cnVulnerabilitiesDb, _dataHandler.SingleSQLDbName("Vulnerabilities"))
-			bOpenRecordSet = DataAccessHelper.OpenRecordsetEx(cnInfo, rsVulnerabilitiesReport, "SELECT * FROM [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName & "InfotblSharedFoldersList] WHERE TaskName = " & DataAccessHelper.Quotes(_taskName) & " AND ReportID = " & DataAccessHelper.Quotes(_reportSource("Report Name").value))
-			bCloseRecordset = DataAccessHelper.OpenRecordsetEx(cnVulnerabilitiesDb, rsSnapInfo, "SELECT * FROM [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName & _dataHandler.Gstr_TableTaskName & _dataHandler.Gstr_TableTimeStamp & "tblSharedFoldersList] WHERE 1=2")
+			bConnectionVulnerabilitiesDB = mGlob.OpenDBConnectionEx(cnInfo, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName)
+			bInvalidRegValue = mGlob.OpenDBConnectionEx(cnVulnerabilitiesDb, _dataHandler.SingleSQLDbName("Vulnerabilities"))
+			bOpenRecordSet = mGlob.OpenRecordsetEx(cnInfo, rsVulnerabilitiesReport, "SELECT * FROM [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName & "InfotblSharedFoldersList] WHERE TaskName = " & mGlob.Quotes(_taskName) & " AND ReportID = " & mGlob.Quotes(_reportSource("Report Name").value))
+			bCloseRecordset = mGlob.OpenRecordsetEx(cnVulnerabilitiesDb, rsSnapInfo, "SELECT * FROM [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName & _dataHandler.Gstr_TableTaskName & _dataHandler.Gstr_TableTimeStamp & "tblSharedFoldersList] WHERE 1=2")
 		End If
 		' Each object is closed only if its open call succeeded. The source connection is closed
 		' last.
@@ -110,58 +110,58 @@ Partial Friend Class ReportExportForm
 							rsSnapInfo.Update()
 							rsVulnerabilitiesReport.MoveNext()
 						End While
-						If DataAccessHelper.BackEndDatabase = SQLBackEnd.JETBackEnd Then
-							DataAccessHelper.CloseRecordset(rsSnapInfo, True)
+						If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+							mGlob.CloseRecordset(rsSnapInfo, True)
 						Else
-							DataAccessHelper.CloseRecordsetEx(rsSnapInfo)
+							mGlob.CloseRecordsetEx(rsSnapInfo)
 						End If
 					End If
-					If DataAccessHelper.BackEndDatabase = SQLBackEnd.JETBackEnd Then
-						DataAccessHelper.CloseRecordset(rsVulnerabilitiesReport, True)
+					If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+						mGlob.CloseRecordset(rsVulnerabilitiesReport, True)
 					Else
-						DataAccessHelper.CloseRecordsetEx(rsVulnerabilitiesReport)
+						mGlob.CloseRecordsetEx(rsVulnerabilitiesReport)
 					End If
 				End If
-				If DataAccessHelper.BackEndDatabase = SQLBackEnd.JETBackEnd Then
-					DataAccessHelper.CloseConnection(cnVulnerabilitiesDb)
+				If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+					mGlob.CloseConnection(cnVulnerabilitiesDb)
 				Else
-					DataAccessHelper.CloseDBConnectionEx(cnVulnerabilitiesDb)
+					mGlob.CloseDBConnectionEx(cnVulnerabilitiesDb)
 				End If
 			End If
-			If DataAccessHelper.BackEndDatabase = SQLBackEnd.JETBackEnd Then
-				DataAccessHelper.CloseConnection(cnInfo)
+			If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+				mGlob.CloseConnection(cnInfo)
 			Else
-				DataAccessHelper.CloseDBConnectionEx(cnInfo)
+				mGlob.CloseDBConnectionEx(cnInfo)
 			End If
 		End If
 		' This second pass closes whatever is still set, for example after a skipped inner block.
 		' Any error from closing an object twice is skipped by On Error Resume Next.
 		If rsVulnerabilitiesReport IsNot Nothing Then
-			If DataAccessHelper.BackEndDatabase = SQLBackEnd.JETBackEnd Then
-				DataAccessHelper.CloseRecordset(rsVulnerabilitiesReport, True)
+			If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+				mGlob.CloseRecordset(rsVulnerabilitiesReport, True)
 			Else
-				DataAccessHelper.CloseRecordsetEx(rsVulnerabilitiesReport)
+				mGlob.CloseRecordsetEx(rsVulnerabilitiesReport)
 			End If
 		End If
 		If rsSnapInfo IsNot Nothing Then
-			If DataAccessHelper.BackEndDatabase = SQLBackEnd.JETBackEnd Then
-				DataAccessHelper.CloseRecordset(rsSnapInfo, True)
+			If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+				mGlob.CloseRecordset(rsSnapInfo, True)
 			Else
-				DataAccessHelper.CloseRecordsetEx(rsSnapInfo)
+				mGlob.CloseRecordsetEx(rsSnapInfo)
 			End If
 		End If
 		If cnInfo IsNot Nothing Then
-			If DataAccessHelper.BackEndDatabase = SQLBackEnd.JETBackEnd Then
-				DataAccessHelper.CloseConnection(cnInfo)
+			If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+				mGlob.CloseConnection(cnInfo)
 			Else
-				DataAccessHelper.CloseDBConnectionEx(cnInfo)
+				mGlob.CloseDBConnectionEx(cnInfo)
 			End If
 		End If
 		If cnVulnerabilitiesDb IsNot Nothing Then
-			If DataAccessHelper.BackEndDatabase = SQLBackEnd.JETBackEnd Then
-				DataAccessHelper.CloseConnection(cnVulnerabilitiesDb)
+			If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+				mGlob.CloseConnection(cnVulnerabilitiesDb)
 			Else
-				DataAccessHelper.CloseDBConnectionEx(cnVulnerabilitiesDb)
+				mGlob.CloseDBConnectionEx(cnVulnerabilitiesDb)
 			End If
 		End If
 	End Sub

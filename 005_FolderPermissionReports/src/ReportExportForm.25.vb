@@ -50,7 +50,7 @@ Partial Friend Class ReportExportForm
                 strSQL = strSQL & strCriteria
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     rcd_Aux = CreateObject("ADODB.Recordset")
-                    blnIsAllOK = OpenRecordSet(rcd_Aux, strSQL, lcn_Conx, DataAccessHelper.CursorTypeEnum.adOpenForwardOnly, DataAccessHelper.LockTypeEnum.adLockReadOnly, DataAccessHelper.CursorLocationEnum.adUseServer)
+                    blnIsAllOK = OpenRecordSet(rcd_Aux, strSQL, lcn_Conx, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseServer)
                 Else
                     blnIsAllOK = OpenRecordsetEx(lcn_Conx, rcd_Aux, strSQL)
                 End If
@@ -237,7 +237,7 @@ ErrHandler:
 
                 If OpenConnection(lcnDB, strDBFullPath) Then
                     strQuery = "Select * from [tblFolders-SOXPermissions] where [Folder Path] =" & Quotes(strFolderPath)
-                    If OpenRecordSet(rstMailID, "Select [Folder Name], [E-mail], [Group Name], [FolderManager] from [tblFolders-SOXPermissions] where [Folder Path] =" & Quotes(strFolderPath), lcnDB, DataAccessHelper.CursorTypeEnum.adOpenDynamic, DataAccessHelper.LockTypeEnum.adLockPessimistic, DataAccessHelper.CursorLocationEnum.adUseServer) Then
+                    If OpenRecordSet(rstMailID, "Select [Folder Name], [E-mail], [Group Name], [FolderManager] from [tblFolders-SOXPermissions] where [Folder Path] =" & Quotes(strFolderPath), lcnDB, mGlob.CursorTypeEnum.adOpenDynamic, mGlob.LockTypeEnum.adLockPessimistic, mGlob.CursorLocationEnum.adUseServer) Then
                         If Not rstMailID Is Nothing Then
                             ' A nonzero ADO State means the recordset is open. Only the first
                             ' matching row is read.

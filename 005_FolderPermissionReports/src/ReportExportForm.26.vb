@@ -46,21 +46,21 @@ Partial Friend Class ReportExportForm
         Try
 
             ' For any other back end type, nothing is added to the list.
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDBType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 adoConn = CreateObject("ADODB.Connection")
                 adoRecSet = CreateObject("ADODB.Recordset")
 
                 Dim nRecCount As Long
 
-                If (DataAccessHelper.OpenConnection(adoConn, sConnectionStr)) Then
+                If (mGlob.OpenConnection(adoConn, sConnectionStr)) Then
 
                     sSQL = "Select * from [tblFolders-SOXPermissions]"
 
-                    If (DataAccessHelper.OpenRecordSet(adoRecSet, "Select [Folder Path] from [tblFolders-SOXPermissions]", _
+                    If (mGlob.OpenRecordSet(adoRecSet, "Select [Folder Path] from [tblFolders-SOXPermissions]", _
                       adoConn, _
-                      DataAccessHelper.CursorTypeEnum.adOpenDynamic, _
-                      DataAccessHelper.LockTypeEnum.adLockPessimistic, _
-                      DataAccessHelper.CursorLocationEnum.adUseServer) = True) Then
+                      mGlob.CursorTypeEnum.adOpenDynamic, _
+                      mGlob.LockTypeEnum.adLockPessimistic, _
+                      mGlob.CursorLocationEnum.adUseServer) = True) Then
                         If Not adoRecSet Is Nothing Then
 
 
@@ -82,18 +82,18 @@ Partial Friend Class ReportExportForm
                         End If
                     End If
                     ' The recordset is closed before its connection.
-                    DataAccessHelper.CloseRecordset(adoRecSet, True)
+                    mGlob.CloseRecordset(adoRecSet, True)
                 End If
-                DataAccessHelper.CloseConnection(adoConn)
+                mGlob.CloseConnection(adoConn)
 
-            ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDBType.MSSQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' For the server database, the name comes from the connection manager, not from
                 ' sConnectionStr.
                 strDBName = ADConnectionManager.GetSQLDBName
-                If DataAccessHelper.OpenDBConnectionEx(adoConn, strDBName) Then
+                If mGlob.OpenDBConnectionEx(adoConn, strDBName) Then
                     ' The table name is the configured tables name, then the prefix, then
                     ' "tblFolders-SOXPermissions".
-                    If (DataAccessHelper.OpenRecordsetEx(adoConn, adoRecSet, "Select [Folder Path] from [" & ADConnectionManager.GetSQLTablesName & strTableNamePrefix & "tblFolders-SOXPermissions]")) Then
+                    If (mGlob.OpenRecordsetEx(adoConn, adoRecSet, "Select [Folder Path] from [" & ADConnectionManager.GetSQLTablesName & strTableNamePrefix & "tblFolders-SOXPermissions]")) Then
                         If Not adoRecSet Is Nothing Then
                             If (adoRecSet.State) Then
 
@@ -106,10 +106,10 @@ Partial Friend Class ReportExportForm
                             End If
                         End If
                     End If
-                    DataAccessHelper.CloseRecordsetEx(adoRecSet)
+                    mGlob.CloseRecordsetEx(adoRecSet)
                 End If
 
-                DataAccessHelper.CloseDBConnectionEx(adoConn)
+                mGlob.CloseDBConnectionEx(adoConn)
 
             End If
         Catch ex

@@ -10,7 +10,7 @@ Partial Friend Class ReportExportForm
     ''' backend connection settings, and then chooses an export route from _folderPath or else
     ''' _exportCount.
     ''' </summary>
-    Private Async Sub Activate_Renamed()
+    Private Async Sub Activate_Renamed() Handles MyBase.Activated
 
         If Not _isCancelled Then
             End
@@ -35,9 +35,9 @@ Partial Friend Class ReportExportForm
                 ' The ADO Open arguments 0 and 1 give a forward-only, read-only recordset. The
                 ' task rows can therefore be walked once, in order, and never written back. The
                 ' Access backend uses lcase; SQL Server uses LOWER and a prefixed table name.
-                _reportSource.Open("Select * From tblScheduledReports Where lcase(TaskName) = " & DataAccessHelper.Quotes(LCase(_taskName)), _connection, 0, 1)
+                _reportSource.Open("Select * From tblScheduledReports Where lcase(TaskName) = " & mGlob.Quotes(LCase(_taskName)), _connection, 0, 1)
             Else
-                _reportSource.Open("Select * From [" & ADConnectionManager.GetSQLTablesName() & "InfotblScheduledReports] Where LOWER(TaskName) = " & DataAccessHelper.Quotes(LCase(_taskName)), _connection, 0, 1)
+                _reportSource.Open("Select * From [" & ADConnectionManager.GetSQLTablesName() & "InfotblScheduledReports] Where LOWER(TaskName) = " & mGlob.Quotes(LCase(_taskName)), _connection, 0, 1)
             End If
 
             ' Connection settings are copied into ADConnectionManager before report work starts.
@@ -306,17 +306,17 @@ Partial Friend Class ReportExportForm
             ' they choose the domain name for the mail, falling back to the host name when no
             ' domain is set.
             If _reportSource("Export").value = "Y1" Then
-                If Not DataAccessHelper.ISEmpty(.GStr_Domain) Then
+                If Not mGlob.ISEmpty(.GStr_Domain) Then
                     strDomainOrHostName = .GStr_Domain
-                ElseIf Not DataAccessHelper.ISEmpty(.GStr_Host) Then
+                ElseIf Not mGlob.ISEmpty(.GStr_Host) Then
                     strDomainOrHostName = .GStr_Host
                 End If
             End If
 
             If strEmail = "Y1" Then
-                If Not DataAccessHelper.ISEmpty(.GStr_Domain) Then
+                If Not mGlob.ISEmpty(.GStr_Domain) Then
                     strDomainOrHostName = .GStr_Domain
-                ElseIf Not DataAccessHelper.ISEmpty(.GStr_Host) Then
+                ElseIf Not mGlob.ISEmpty(.GStr_Host) Then
                     strDomainOrHostName = .GStr_Host
                 End If
 
@@ -442,7 +442,7 @@ Partial Friend Class ReportExportForm
                     ' mapping is repeated before every Mailer or exporter is built.
                     If DataAccessHelper.strTotalUnits = "Unlimited" Then
                         DataAccessHelper.lngTotalUnits = -1
-                    ElseIf Not DataAccessHelper.ISEmpty(DataAccessHelper.strTotalUnits) Then
+                    ElseIf Not mGlob.ISEmpty(DataAccessHelper.strTotalUnits) Then
                         DataAccessHelper.lngTotalUnits = CLng(DataAccessHelper.strTotalUnits)
                     Else
                         DataAccessHelper.lngTotalUnits = 10
@@ -565,7 +565,7 @@ Partial Friend Class ReportExportForm
 
             ReportName = reports.GetReportName(_reportSource("Report Name").value)
 
-            If DataAccessHelper.GB_FullVersion Then
+            If mGlob.GB_FullVersion Then
                 bEvaluation = False
             Else
                 bEvaluation = True
@@ -574,7 +574,7 @@ Partial Friend Class ReportExportForm
             If strEmail = "Y" Then
                 strMailReportName = ReportName
 
-                If DataAccessHelper.GB_FullVersion Then
+                If mGlob.GB_FullVersion Then
                     bEvaluation = False
                 Else
                     bEvaluation = True
@@ -602,7 +602,7 @@ Partial Friend Class ReportExportForm
                 DataAccessHelper.strUnitDisplayName = mVariables.gstrAuditorModuleUnitDisplayName
                 If DataAccessHelper.strTotalUnits = "Unlimited" Then
                     DataAccessHelper.lngTotalUnits = -1
-                ElseIf Not DataAccessHelper.ISEmpty(DataAccessHelper.strTotalUnits) Then
+                ElseIf Not mGlob.ISEmpty(DataAccessHelper.strTotalUnits) Then
                     DataAccessHelper.lngTotalUnits = CLng(DataAccessHelper.strTotalUnits)
                 Else
                     DataAccessHelper.lngTotalUnits = 10
@@ -638,7 +638,7 @@ Partial Friend Class ReportExportForm
                     DataAccessHelper.strUnitDisplayName = mVariables.gstrAuditorModuleUnitDisplayName
                     If DataAccessHelper.strTotalUnits = "Unlimited" Then
                         DataAccessHelper.lngTotalUnits = -1
-                    ElseIf Not DataAccessHelper.ISEmpty(DataAccessHelper.strTotalUnits) Then
+                    ElseIf Not mGlob.ISEmpty(DataAccessHelper.strTotalUnits) Then
                         DataAccessHelper.lngTotalUnits = CLng(DataAccessHelper.strTotalUnits)
                     Else
                         DataAccessHelper.lngTotalUnits = 10
@@ -696,7 +696,7 @@ Partial Friend Class ReportExportForm
 
                             If ReportType = "Report219" AndAlso Not IsNothing(vecFormulaReports) Then
                                 For X = 0 To vecFormulaReports.Count - 1
-                                    If Not DataAccessHelper.ISEmpty(Trim(vecFormulaReports(X))) Then
+                                    If Not mGlob.ISEmpty(Trim(vecFormulaReports(X))) Then
                                         reports.PutUNCFolderPathName(vecFormulaReports(X))
 
                                         If Not (ReportType = "Report222" Or ReportType = "Report223" Or ReportType = "Report224" Or ReportType = "Report225") Then
@@ -733,7 +733,7 @@ Partial Friend Class ReportExportForm
                     DataAccessHelper.strUnitDisplayName = mVariables.gstrAuditorModuleUnitDisplayName
                     If DataAccessHelper.strTotalUnits = "Unlimited" Then
                         DataAccessHelper.lngTotalUnits = -1
-                    ElseIf Not DataAccessHelper.ISEmpty(DataAccessHelper.strTotalUnits) Then
+                    ElseIf Not mGlob.ISEmpty(DataAccessHelper.strTotalUnits) Then
                         DataAccessHelper.lngTotalUnits = CLng(DataAccessHelper.strTotalUnits)
                     Else
                         DataAccessHelper.lngTotalUnits = 10
@@ -752,7 +752,7 @@ Partial Friend Class ReportExportForm
 
                         If Not IsNothing(varEnumeratedSharedFoldersList) Then
                             For X = 0 To UBound(varEnumeratedSharedFoldersList)
-                                If Not DataAccessHelper.ISEmpty(Trim(varEnumeratedSharedFoldersList(X))) Then
+                                If Not mGlob.ISEmpty(Trim(varEnumeratedSharedFoldersList(X))) Then
                                     reports.PutUNCFolderPathName(varEnumeratedSharedFoldersList(X))
 
                                     If Not (ReportType = "Report222" Or ReportType = "Report223" Or ReportType = "Report224" Or ReportType = "Report225") Then
@@ -785,7 +785,7 @@ Partial Friend Class ReportExportForm
                         If ReportType <> "Report219" Then
                             If Not IsNothing(varEnumeratedSharedFoldersList) Then
                                 For X = 0 To UBound(varEnumeratedSharedFoldersList)
-                                    If Not DataAccessHelper.ISEmpty(Trim(varEnumeratedSharedFoldersList(X))) Then
+                                    If Not mGlob.ISEmpty(Trim(varEnumeratedSharedFoldersList(X))) Then
                                         reports.PutUNCFolderPathName(varEnumeratedSharedFoldersList(X))
 
                                         If Not (ReportType = "Report222" Or ReportType = "Report223" Or ReportType = "Report224" Or ReportType = "Report225") Then
@@ -845,7 +845,7 @@ Partial Friend Class ReportExportForm
 
                                         If Sql_conn_Servercopy.State = ConnectionState.Open Then
 
-                                            If Not IsNothing(varEnumeratedSharedFoldersList) AndAlso Not DataAccessHelper.ISEmpty(Trim(strMailBodyQueryCustom)) Then
+                                            If Not IsNothing(varEnumeratedSharedFoldersList) AndAlso Not mGlob.ISEmpty(Trim(strMailBodyQueryCustom)) Then
                                                 reports.PutUNCFolderPathName(strMailBodyQueryCustom)
 
                                                 If Not (ReportType = "Report222" Or ReportType = "Report223" Or ReportType = "Report224" Or ReportType = "Report225") Then
@@ -870,7 +870,7 @@ Partial Friend Class ReportExportForm
                                                 ' Full versions bulk-copy the query results straight
                                                 ' into SQL Server. Evaluation versions first fill
                                                 ' the grid, and only the grid contents are exported.
-                                                If DataAccessHelper.GB_FullVersion = True Then
+                                                If mGlob.GB_FullVersion = True Then
                                                     _sqlExporter.ExportTOSQLUsingBulkCopy(ReportName & " " & strStartIndex & " " & strEndIndex & " " & strLeafFolderName, sSQL_TblTaskInfo, DataAccessHelper.SQLExportTimeStamp, _taskName, Sql_conn_Servercopy, objConnectionEvalCustom, FieldMappingCustom)
                                                 Else
                                                     FillGridViewForEvalSQlExport(ReportGrid, sSQL_TblTaskInfo)
@@ -879,7 +879,7 @@ Partial Friend Class ReportExportForm
 
                                             End If
 
-                                            If Not DataAccessHelper.GB_FullVersion = True Then
+                                            If Not mGlob.GB_FullVersion = True Then
                                                 _sqlExporter.ExportDataGridContentsToSQL(ReportGrid, ReportName & " " & strStartIndex & " " & strEndIndex & " " & strLeafFolderName, DataAccessHelper.SQLExportTimeStamp, _taskName, Nothing)
                                             End If
 
@@ -929,7 +929,7 @@ Partial Friend Class ReportExportForm
                             sSQL_TblTaskInfo = ""
                             If strEmail = "Y" AndAlso Not IsNothing(vecMailBodyQueryCustom) Then
                                 For X = 0 To vecMailBodyQueryCustom.Count - 1
-                                    If Not DataAccessHelper.ISEmpty(Trim(vecMailBodyQueryCustom(X))) Then
+                                    If Not mGlob.ISEmpty(Trim(vecMailBodyQueryCustom(X))) Then
                                         reports.PutUNCFolderPathName(vecMailBodyQueryCustom(X))
 
                                         If Not (ReportType = "Report222" Or ReportType = "Report223" Or ReportType = "Report224" Or ReportType = "Report225") Then
@@ -975,7 +975,7 @@ Partial Friend Class ReportExportForm
                         If ConnectObject_Server.State = ConnectionState.Open Then
                             If Not IsNothing(varEnumeratedSharedFoldersList) Then
                                 For X = 0 To UBound(varEnumeratedSharedFoldersList)
-                                    If Not DataAccessHelper.ISEmpty(Trim(varEnumeratedSharedFoldersList(X))) Then
+                                    If Not mGlob.ISEmpty(Trim(varEnumeratedSharedFoldersList(X))) Then
 
                                         reports.PutUNCFolderPathName(varEnumeratedSharedFoldersList(X))
 
@@ -994,7 +994,7 @@ Partial Friend Class ReportExportForm
 
                                         txtStatus.Text = "Exporting to SQL..."
 
-                                        If DataAccessHelper.GB_FullVersion = True Then
+                                        If mGlob.GB_FullVersion = True Then
                                             _sqlExporter.ExportTOSQLUsingBulkCopy(ReportName, sSQL_TblTaskInfo, DataAccessHelper.SQLExportTimeStamp, _taskName, ConnectObject_Server, ConnectObject_ServerCopy, FieldMapping)
                                         Else
                                             FillGridViewForEvalSQlExport(ReportGrid, sSQL_TblTaskInfo)
@@ -1006,7 +1006,7 @@ Partial Friend Class ReportExportForm
                                 Next
                             End If
 
-                            If Not DataAccessHelper.GB_FullVersion = True Then
+                            If Not mGlob.GB_FullVersion = True Then
                                 _sqlExporter.ExportDataGridContentsToSQL(ReportGrid, ReportName, DataAccessHelper.SQLExportTimeStamp, _taskName, Nothing)
                             End If
 
@@ -1019,7 +1019,7 @@ Partial Friend Class ReportExportForm
                     sSQL_TblTaskInfo = ""
                     If Not IsNothing(varEnumeratedSharedFoldersList) Then
                         For X = 0 To UBound(varEnumeratedSharedFoldersList)
-                            If Not DataAccessHelper.ISEmpty(Trim(varEnumeratedSharedFoldersList(X))) Then
+                            If Not mGlob.ISEmpty(Trim(varEnumeratedSharedFoldersList(X))) Then
                                 reports.PutUNCFolderPathName(varEnumeratedSharedFoldersList(X))
 
                                 txtStatus.Text = "Exporting report..."
@@ -1082,7 +1082,7 @@ Partial Friend Class ReportExportForm
                 If ReportType <> "Report219" Then
                     If Not IsNothing(varEnumeratedSharedFoldersList) Then
                         For X = 0 To UBound(varEnumeratedSharedFoldersList)
-                            If Not DataAccessHelper.ISEmpty(Trim(varEnumeratedSharedFoldersList(X))) Then
+                            If Not mGlob.ISEmpty(Trim(varEnumeratedSharedFoldersList(X))) Then
                                 reports.PutUNCFolderPathName(varEnumeratedSharedFoldersList(X))
 
                                 If Not String.IsNullOrWhiteSpace(sSQL_TblTaskInfo) Then
@@ -1135,7 +1135,7 @@ Partial Friend Class ReportExportForm
                 sSQL_TblTaskInfo = ""
                 If ReportType = "Report219" AndAlso Not IsNothing(varEnumeratedSharedFoldersList) Then
                     For X = 0 To UBound(varEnumeratedSharedFoldersList)
-                        If Not DataAccessHelper.ISEmpty(Trim(varEnumeratedSharedFoldersList(X))) Then
+                        If Not mGlob.ISEmpty(Trim(varEnumeratedSharedFoldersList(X))) Then
                             reports.PutUNCFolderPathName(varEnumeratedSharedFoldersList(X))
 
                             If Not (ReportType = "Report222" Or ReportType = "Report223" Or ReportType = "Report224" Or ReportType = "Report225") Then

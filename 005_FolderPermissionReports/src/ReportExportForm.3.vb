@@ -57,7 +57,7 @@ Partial Friend Class ReportExportForm
             ' report's header.
             .GFrm.ReportGrid.ColumnCount = 0
             .GStr_Resource = "Reports"
-            If BackEndDatabase = NTFSAuditorManager.DataStore.DataStoreType.MSAccess Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call .CheckDb(".")
                 configConnection = CreateObject("ADODB.Connection")
                 configConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & _dataHandler.DbName("Reports"))
@@ -74,14 +74,14 @@ Partial Friend Class ReportExportForm
 
             ' The delete above runs before any insert, so a rerun of this task replaces its
             ' tblReportConfig rows instead of adding to them.
-            If BackEndDatabase = NTFSAuditorManager.DataStore.DataStoreType.MSAccess Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 scheduleRecordset = CreateObject("ADODB.RecordSet")
                 scheduleRecordset.CursorLocation = 3 'To provide client side cursor location
                 ' TaskName is compared in lower case, so the match ignores case. STab must
                 ' equal the report name. 2 and 3 are ADO's dynamic cursor and optimistic lock.
                 scheduleRecordset.Open("Select * from tblSchedules Where lcase(TaskName)=" & Quotes(LCase(_taskName)) & " And  [STab]=" & Quotes(_reportSource("Report Name").value), _connection, 2, 3)
             Else
-                OpenRecordsetEx_WithLocation(_connection, scheduleRecordset, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "InfotblSchedules] Where LOWER(TaskName)=" & Quotes(LCase(_taskName)) & " And  [STab]=" & Quotes(_reportSource("Report Name").value), DataAccessHelper.CursorLocationEnum.adUseClient)
+                OpenRecordsetEx_WithLocation(_connection, scheduleRecordset, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "InfotblSchedules] Where LOWER(TaskName)=" & Quotes(LCase(_taskName)) & " And  [STab]=" & Quotes(_reportSource("Report Name").value), mGlob.CursorLocationEnum.adUseClient)
             End If
 
             reportObject = New NTFSAuditorManager.Reports
@@ -133,11 +133,11 @@ Partial Friend Class ReportExportForm
 
             If criteriaRequired = True Then
                 rootNodeCount = 0   'To set the no of rootnode
-                If BackEndDatabase = NTFSAuditorManager.DataStore.DataStoreType.MSAccess Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     criteriaRecordset = CreateObject("ADODB.Recordset")
                     criteriaRecordset.Open("Select Criteria2 from [tblCriteria2] where TaskName =" & Quotes(_taskName) & " and ReportID = " & Quotes(_reportSource("Report Name").value), _connection, 2, 3)
                 Else
-                    OpenRecordsetEx_WithLocation(_connection, criteriaRecordset, "Select Criteria2 from [" & ADConnectionManager.GetSQLTablesName() & "InfotblCriteria2] where TaskName =" & Quotes(_taskName) & " and ReportID = " & Quotes(_reportSource("Report Name").value), DataAccessHelper.CursorLocationEnum.adUseClient)
+                    OpenRecordsetEx_WithLocation(_connection, criteriaRecordset, "Select Criteria2 from [" & ADConnectionManager.GetSQLTablesName() & "InfotblCriteria2] where TaskName =" & Quotes(_taskName) & " and ReportID = " & Quotes(_reportSource("Report Name").value), mGlob.CursorLocationEnum.adUseClient)
                 End If
                 Do While Not criteriaRecordset.EOF
                     ReDim criteriaValues(0) 'Reset the array for childnodes
@@ -211,7 +211,7 @@ Partial Friend Class ReportExportForm
             ' _logFilePath holds the grid header from here on, and it is the value
             ' SendPowerMail receives below.
             _logFilePath = reportObject.GetGridHeader  'Hide the Group column, Group & Report Filter Collumn
-            Call FillDGrid(.GGrid, reportQuery, IIf(BackEndDatabase = NTFSAuditorManager.DataStore.DataStoreType.MSAccess, .DbName("."), .SingleSQLDbName(".")), reportObject.GetGridHeader, False, True)
+            Call FillDGrid(.GGrid, reportQuery, IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), reportObject.GetGridHeader, False, True)
             ' GStr_Tab switches from "Reports-<name>" to the display report name, and both the
             ' export and the mail use it.
             .GStr_Tab = reportObject.GetReportName(_reportSource("Report Name").value)  'Get the report name and assign reportname to gstr_tab
@@ -225,7 +225,7 @@ Partial Friend Class ReportExportForm
                     fileName = Mid(sourceName, InStr(sourceName, "\") + 1)  'If the servername is a remote systemname
                 End If
                 Dim strDatabaseName As String = String.Empty
-                If BackEndDatabase = NTFSAuditorManager.DataStore.DataStoreType.MSAccess Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     strDatabaseName = .DbName(".")
                 Else
                     strDatabaseName = .SingleSQLDbName(".")
@@ -252,7 +252,7 @@ Partial Friend Class ReportExportForm
                     blnSplit = False
                 End If
                 Dim strDatabaseName As String = String.Empty
-                If BackEndDatabase = NTFSAuditorManager.DataStore.DataStoreType.MSAccess Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     strDatabaseName = .DbName(".")
                 Else
                     strDatabaseName = .SingleSQLDbName(".")

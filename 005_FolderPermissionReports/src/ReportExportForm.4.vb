@@ -2,7 +2,7 @@ Imports System.Data.OleDb
 Partial Friend Class ReportExportForm
     Inherits System.Windows.Forms.Form
 
-    Private Sub ExecuteReportTask(ByVal sendMail As String, ByVal reportName As String, ByVal mailFrom As String, ByVal mailTo As String, ByVal mailSubject As String, ByVal mailBody As String, ByVal smtpServer As String, ByVal attachReport As String, ByVal profileName As String, ByVal computerListOption As ComputerListOptions, ByVal inputSource As InputOptionSource)
+    Private Sub ExecuteReportTask(ByVal sendMail As String, ByVal reportName As String, ByVal mailFrom As String, ByVal mailTo As String, ByVal mailSubject As String, ByVal mailBody As String, ByVal smtpServer As String, ByVal attachReport As String, ByVal profileName As String, ByVal computerListOption As mVariables.ScanProfileTypeEnum, ByVal inputSource As mVariables.ReportHostInputOptionEnum)
         ' Any runtime error continues at the next statement. A failed open, query or Mid call does
         ' not stop the task, and the variables it would have set keep their earlier values.
         On Error Resume Next

@@ -3,7 +3,7 @@ Partial Friend Class ReportExportForm
     Inherits System.Windows.Forms.Form
 
 #Region "Builtin Report Data"
-    Private Sub PrepareBuiltinReportData(ByRef databasePath As String, ByVal scanType As String, ByRef reportType As Short, ByRef profileName As String, ByRef computerListOptions As DatabaseHelper.ComputerListOptions)
+    Private Sub PrepareBuiltinReportData(ByRef databasePath As String, ByVal scanType As String, ByRef reportType As Short, ByRef profileName As String, ByRef computerListOptions As mVariables.ScanProfileTypeEnum)
         On Error GoTo CatchErr
         Dim saved As Boolean
         Dim index As Integer

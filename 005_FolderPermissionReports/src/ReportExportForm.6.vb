@@ -63,14 +63,14 @@ Partial Friend Class ReportExportForm
             reportConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & _dataHandler.DbName("Reports"))
             ' Clears this task's earlier rows so tblReportConfig lists only the sources recorded
             ' in this run.
-            reportConn.Execute("Delete from tblReportConfig where TaskName = " & DataAccessHelper.Quotes(_taskName))
+            reportConn.Execute("Delete from tblReportConfig where TaskName = " & mGlob.Quotes(_taskName))
             CopyCriteria1()
             CopyCriteria2()
             scheduleRs = CreateObject("ADODB.RecordSet")
             scheduleRs.CursorLocation = 3
             ' Both sides are lower-cased so the task name matches regardless of case. In ADO, 3 is
             ' a client cursor, 2 a dynamic cursor and 3 optimistic locking.
-            scheduleRs.Open("Select * from tblSchedules Where lcase(TaskName)=" & DataAccessHelper.Quotes(LCase(_taskName)) & " And  [STab]=" & DataAccessHelper.Quotes(_reportSource("Report Name").value), _connection, 2, 3)
+            scheduleRs.Open("Select * from tblSchedules Where lcase(TaskName)=" & mGlob.Quotes(LCase(_taskName)) & " And  [STab]=" & mGlob.Quotes(_reportSource("Report Name").value), _connection, 2, 3)
             reports = New NTFSAuditorManager.Reports
             reports.gobj_DataHandler = _dataHandler
             If Not scheduleRs.EOF Then
@@ -96,7 +96,7 @@ Partial Friend Class ReportExportForm
                         _pageIndex = _pageIndex + 1
                         ReDim Preserve domainList(_pageIndex - 1)
                         domainList(_pageIndex - 1) = domainRs("Domain Name").value
-                        reportConn.Execute("Insert into tblReportConfig (TaskName,ReportID,Detail1) values(" & DataAccessHelper.Quotes(_taskName) & "," & DataAccessHelper.Quotes(_reportSource("Report Name").value) & "," & DataAccessHelper.Quotes(domainRs("Domain Name").value) & ")")
+                        reportConn.Execute("Insert into tblReportConfig (TaskName,ReportID,Detail1) values(" & mGlob.Quotes(_taskName) & "," & mGlob.Quotes(_reportSource("Report Name").value) & "," & mGlob.Quotes(domainRs("Domain Name").value) & ")")
                         domainRs.MoveNext()
                     End While
                     domainRs.Close()
@@ -107,18 +107,18 @@ Partial Friend Class ReportExportForm
                     While Not scheduleRs.EOF
                         ' A source with a backslash is a server and keeps the text after the first
                         ' backslash, e.g. "CORP\FS01" gives "\\FS01"; without one it is a domain.
-                        If InStr(DataAccessHelper.Nvl(scheduleRs("Src Name").value, ""), "\") Then
+                        If InStr(mGlob.Nvl(scheduleRs("Src Name").value, ""), "\") Then
                             _reportRows = _reportRows + 1
                             ReDim Preserve serverList(_reportRows - 1)
                             serverName = Mid(scheduleRs("Src Name").value, (InStr(scheduleRs("Src Name").value, "\") + 1))
                             serverList(_reportRows - 1) = "\\" & serverName
-                            reportConn.Execute("Insert into tblReportConfig (TaskName,ReportID,Detail1) values(" & DataAccessHelper.Quotes(_taskName) & "," & DataAccessHelper.Quotes(_reportSource("Report Name").value) & "," & DataAccessHelper.Quotes(serverName) & ")")
+                            reportConn.Execute("Insert into tblReportConfig (TaskName,ReportID,Detail1) values(" & mGlob.Quotes(_taskName) & "," & mGlob.Quotes(_reportSource("Report Name").value) & "," & mGlob.Quotes(serverName) & ")")
                         Else
                             _pageIndex = _pageIndex + 1
                             ReDim Preserve domainList(_pageIndex - 1)
                             domainList(_pageIndex - 1) = scheduleRs("Src Name").value
                             sourceName = scheduleRs("Src Name").value
-                            reportConn.Execute("Insert into tblReportConfig (TaskName,ReportID,Detail1) values(" & DataAccessHelper.Quotes(_taskName) & "," & DataAccessHelper.Quotes(_reportSource("Report Name").value) & "," & DataAccessHelper.Quotes(sourceName) & ")")
+                            reportConn.Execute("Insert into tblReportConfig (TaskName,ReportID,Detail1) values(" & mGlob.Quotes(_taskName) & "," & mGlob.Quotes(_reportSource("Report Name").value) & "," & mGlob.Quotes(sourceName) & ")")
                         End If
                         scheduleRs.MoveNext()
                     End While
@@ -130,7 +130,7 @@ Partial Friend Class ReportExportForm
                     ReDim domainList(_pageIndex)
 
                     serverList(_reportRows - 1) = "\\" & scheduleRs("Src Name").value
-                    reportConn.Execute("Insert into tblReportConfig (TaskName,ReportID,Detail1) values(" & DataAccessHelper.Quotes(_taskName) & "," & DataAccessHelper.Quotes(_reportSource("Report Name").value) & "," & DataAccessHelper.Quotes(scheduleRs("Src Name").value) & ")")
+                    reportConn.Execute("Insert into tblReportConfig (TaskName,ReportID,Detail1) values(" & mGlob.Quotes(_taskName) & "," & mGlob.Quotes(_reportSource("Report Name").value) & "," & mGlob.Quotes(scheduleRs("Src Name").value) & ")")
                 End If
             End If
             .GStr_Tab = "Reports-" & _reportSource("Report Name").value
@@ -140,7 +140,7 @@ Partial Friend Class ReportExportForm
             If isCriteriaRequired = True Then
                 criteriaIndex = 0
                 criteriaRs = CreateObject("ADODB.Recordset")
-                criteriaRs.Open("Select Criteria2 from tblCriteria2 where TaskName =" & DataAccessHelper.Quotes(_taskName) & " and ReportID = " & DataAccessHelper.Quotes(_reportSource("Report Name").value), _connection, 2, 3)
+                criteriaRs.Open("Select Criteria2 from tblCriteria2 where TaskName =" & mGlob.Quotes(_taskName) & " and ReportID = " & mGlob.Quotes(_reportSource("Report Name").value), _connection, 2, 3)
                 While Not criteriaRs.EOF
                     ReDim criteriaList(0)
                     criteriaPrefix = VB.Left(criteriaRs("Criteria2").value, 2)
@@ -169,7 +169,7 @@ Partial Friend Class ReportExportForm
                             _pageIndex = 0
                             ReDim serverList(0)
                             serverList(0) = "\\" & sourceName
-                            reportConn.Execute("Insert into tblReportConfig (TaskName,ReportID,Detail1) values(" & DataAccessHelper.Quotes(_taskName) & "," & DataAccessHelper.Quotes(_reportSource("Report Name").value) & "," & DataAccessHelper.Quotes(sourceName) & ")")
+                            reportConn.Execute("Insert into tblReportConfig (TaskName,ReportID,Detail1) values(" & mGlob.Quotes(_taskName) & "," & mGlob.Quotes(_reportSource("Report Name").value) & "," & mGlob.Quotes(sourceName) & ")")
                         Else
                             _pageIndex = 1
                             _reportRows = 0
@@ -178,7 +178,7 @@ Partial Friend Class ReportExportForm
                             ReDim domainList(_pageIndex)
                             domainList(0) = Mid(criteriaRs("Criteria2").value, 3, InStr(criteriaRs("Criteria2").value, "\") - 3)
 
-                            reportConn.Execute("Insert into tblReportConfig (TaskName,ReportID,Detail1) values(" & DataAccessHelper.Quotes(_taskName) & "," & DataAccessHelper.Quotes(_reportSource("Report Name").value) & "," & DataAccessHelper.Quotes(domainList(0)) & ")")
+                            reportConn.Execute("Insert into tblReportConfig (TaskName,ReportID,Detail1) values(" & mGlob.Quotes(_taskName) & "," & mGlob.Quotes(_reportSource("Report Name").value) & "," & mGlob.Quotes(domainList(0)) & ")")
                         End If
 
                     ElseIf VB.Left(criteriaPrefix, "1") = "S" Then
@@ -187,7 +187,7 @@ Partial Friend Class ReportExportForm
                         ReDim serverList(0)
                         serverList(0) = "\\" & Mid(criteriaRs("Criteria2").value, 3, InStr(criteriaRs("Criteria2").value, "\") - 3)
                         sourceName = Mid(serverList(0), 3)
-                        reportConn.Execute("Insert into tblReportConfig (TaskName,ReportID,Detail1) values(" & DataAccessHelper.Quotes(_taskName) & "," & DataAccessHelper.Quotes(_reportSource("Report Name").value) & "," & DataAccessHelper.Quotes(sourceName) & ")")
+                        reportConn.Execute("Insert into tblReportConfig (TaskName,ReportID,Detail1) values(" & mGlob.Quotes(_taskName) & "," & mGlob.Quotes(_reportSource("Report Name").value) & "," & mGlob.Quotes(sourceName) & ")")
                     End If
                     ' Runs once per criteria row; a row starting with neither D nor S reuses the
                     ' lists left by the schedule section or an earlier row.

@@ -16,7 +16,7 @@ Partial Friend Class ReportExportForm
 
         Dim intReadHidden As Short
         Dim frmReport As Object, strReport As Object
-        Dim computerOptions As DatabaseHelper.ComputerListOptions
+        Dim computerOptions As mVariables.ScanProfileTypeEnum
         Dim ReportPath As String, strAlertID As String, strReportName As String
         Dim ReportName As String = String.Empty
 
@@ -31,7 +31,7 @@ Partial Friend Class ReportExportForm
         ' With the Directory attribute, Dir returns an empty string when the folder is missing. If
         ' creating it fails, the method stops before any report is run.
         If Len(Dir(ReportPath, FileAttribute.ReadOnly Or FileAttribute.Hidden Or FileAttribute.System Or FileAttribute.Directory)) = 0 Then
-            If Not DatabaseHelper.CreateFolder(ReportPath) Then
+            If Not DataAccessHelper.CreateFolder(ReportPath) Then
                 Exit Sub
             End If
         End If
@@ -41,10 +41,10 @@ Partial Friend Class ReportExportForm
         ' Colons are replaced because Windows folder names cannot contain them, giving a name such
         ' as "yyyy-MM-dd hh.mm.ss" under the task folder.
         DHObj.Gstr_ExportPath = ReportPath & "\" & Format(Today, "yyyy-MM-dd") & " " & Replace(TimeOfDay, ":", ".")
-        DatabaseHelper.ReportExportPath = DHObj.Gstr_ExportPath
+        DataAccessHelper.ReportExportPath = DHObj.Gstr_ExportPath
 
         If Len(Dir(DHObj.Gstr_ExportPath, FileAttribute.ReadOnly Or FileAttribute.Hidden Or FileAttribute.System Or FileAttribute.Directory)) = 0 Then
-            If Not DatabaseHelper.CreateFolder(DHObj.Gstr_ExportPath) Then
+            If Not DataAccessHelper.CreateFolder(DHObj.Gstr_ExportPath) Then
                 Exit Sub
             End If
         End If
@@ -62,16 +62,16 @@ Partial Friend Class ReportExportForm
             ReportName = Mid(strReportName, 1, InStr(strReportName, "-") - 1).Trim()
             ReportTaskName = Mid(strReportName, InStr(strReportName, "-") + 1).Trim()
 
-            If DatabaseHelper.BackEndDatabase = 1 Then
+            If DataAccessHelper.BackEndDatabase = 1 Then
                 If ReportName = "Domains" Then
                     ' Domains tables get the "STDDOMREP" prefix in front of the yyyyMMdd plus
                     ' hhmmss stamp. Other reports use the bare stamp. This only applies when
                     ' BackEndDatabase is 1.
                     _dataHandler.Gstr_TableTimeStamp = "STDDOMREP" & Format(Today, "yyyyMMdd").Trim() & Format(TimeOfDay, "hhmmss")
-                    DatabaseHelper.SQLExportTimeStamp = DateTime.Now.ToString()
+                    DataAccessHelper.SQLExportTimeStamp = DateTime.Now.ToString()
                 Else
                     _dataHandler.Gstr_TableTimeStamp = Format(Today, "yyyyMMdd").Trim() & Format(TimeOfDay, "hhmmss")
-                    DatabaseHelper.SQLExportTimeStamp = DateTime.Now.ToString()
+                    DataAccessHelper.SQLExportTimeStamp = DateTime.Now.ToString()
                 End If
             End If
 
@@ -96,7 +96,7 @@ Partial Friend Class ReportExportForm
                 _dataHandler.GStr_Resource = "Users"
                 ReportName = "Users"
                 strReportName = "Users-" & ReportTaskName
-                strReportName = DatabaseHelper.GetDisplayTabNameFromInternalTabName(strReportName)
+                strReportName = DataAccessHelper.GetDisplayTabNameFromInternalTabName(strReportName)
 
                 DHObj.GStr_FileName = _reportSource("Report Name").Value
                 DHObj.GStr_Tab = strReportName
@@ -104,13 +104,13 @@ Partial Friend Class ReportExportForm
                 _dataHandler.GStr_Resource = "Resources"
                 ReportName = "Resources"
                 strReportName = "Resources-" & ReportTaskName
-                strReportName = DatabaseHelper.GetDisplayTabNameFromInternalTabName(strReportName)
+                strReportName = DataAccessHelper.GetDisplayTabNameFromInternalTabName(strReportName)
 
                 DHObj.GStr_FileName = _reportSource("Report Name").Value
                 DHObj.GStr_Tab = strReportName
             Else
                 _dataHandler.GStr_Resource = ReportName
-                strReportName = DatabaseHelper.GetDisplayTabNameFromInternalTabName(strReportName)
+                strReportName = DataAccessHelper.GetDisplayTabNameFromInternalTabName(strReportName)
 
                 DHObj.GStr_FileName = strReportName
                 DHObj.GStr_Tab = _reportSource("Report Name").Value
@@ -119,7 +119,7 @@ Partial Friend Class ReportExportForm
 
             DHObj.Gstr_ExportFormat = _reportSource("Export Format").value
 
-            intReadHidden = DatabaseHelper.GetReportHostInputOption(IIf(DatabaseHelper.BackEndDatabase = 0,
+            intReadHidden = DataAccessHelper.GetReportHostInputOption(IIf(DataAccessHelper.BackEndDatabase = 0,
                                                           mGlob.CurrentPath("NTFSSAInfo.src", True), ADConnectionManager.GetSQLDBName()),
                                                           _reportSource("Report Name").value,
                                                           _taskName,
@@ -138,7 +138,7 @@ Partial Friend Class ReportExportForm
                                 _printerName,
                                 ReportName,
                                 Nothing,
-                                IIf(DatabaseHelper.BackEndDatabase = 0, _dataHandler.DbName(ReportName), _dataHandler.SingleSQLDbName(ReportName)),
+                                IIf(DataAccessHelper.BackEndDatabase = 0, _dataHandler.DbName(ReportName), _dataHandler.SingleSQLDbName(ReportName)),
                                 _reportSource("Email").value,
                                 _reportSource("Email Format").value,
                                 _reportSource("To Address").value,
@@ -150,7 +150,7 @@ Partial Friend Class ReportExportForm
 
             ElseIf intReadHidden = 1 Then
 
-                ProcessDomainComputers(IIf(DatabaseHelper.BackEndDatabase = 0, _dataHandler.DbName(ReportName), _dataHandler.SingleSQLDbName(ReportName)),
+                ProcessDomainComputers(IIf(DataAccessHelper.BackEndDatabase = 0, _dataHandler.DbName(ReportName), _dataHandler.SingleSQLDbName(ReportName)),
                                        ReportName,
                                        _reportSource("Report Name").value,
                                        strReportName,

@@ -11,7 +11,7 @@ Partial Friend Class ReportExportForm
     ''' profile's computer list exists for each domain. Progress advances once after the database
     ''' check and once at the end.
     ''' </summary>
-    Private Sub ProcessDomainComputers(ByRef gstrmain_profile As String, ByRef gstr_Resource As String, ByRef gstr_ReportName As String, ByRef gstr_ScheduleName As String, ByRef gnum_DomainOption As Short, ByRef gstr_ScanProfileName As String, ByRef gEnm_ComputerListOption As DataAccessHelper.ComputerListOptions, ByRef gstr_DomainList As String, ByRef gstr_ExportInclude As String, ByRef gstr_ExportFormat As String, ByRef gstr_PrintInclude As String, ByRef gstr_PrinterName As String, ByVal gstr_emailInclude As String, ByVal gstr_emailSMTPServer As String, ByVal gstr_emailToAddress As String, ByVal gstr_emailFromAddress As String, ByVal gstr_emailBody As String, ByVal gstr_emailAttachment As String, ByVal gstr_emailSubject As String, ByVal gstr_emailOption As String)
+    Private Sub ProcessDomainComputers(ByRef gstrmain_profile As String, ByRef gstr_Resource As String, ByRef gstr_ReportName As String, ByRef gstr_ScheduleName As String, ByRef gnum_DomainOption As Short, ByRef gstr_ScanProfileName As String, ByRef gEnm_ComputerListOption As mVariables.ScanProfileTypeEnum, ByRef gstr_DomainList As String, ByRef gstr_ExportInclude As String, ByRef gstr_ExportFormat As String, ByRef gstr_PrintInclude As String, ByRef gstr_PrinterName As String, ByVal gstr_emailInclude As String, ByVal gstr_emailSMTPServer As String, ByVal gstr_emailToAddress As String, ByVal gstr_emailFromAddress As String, ByVal gstr_emailBody As String, ByVal gstr_emailAttachment As String, ByVal gstr_emailSubject As String, ByVal gstr_emailOption As String)
         ' Any error is logged and execution resumes at Cleanup, so the final progress increment
         ' also runs on failure.
         On Error GoTo ErrHandle
@@ -35,7 +35,7 @@ Partial Friend Class ReportExportForm
             If IsNothing(vnt_RetDomainArray) = False Then
                 ' Decided once from the resource, so every domain in the profile takes the same
                 ' export path.
-                lbln_CustomDomain = DataAccessHelper.IsDomainResourceName(gstr_Resource)
+                lbln_CustomDomain = mGlob.IsDomainResourceName(gstr_Resource)
                 For lgnum_count = 0 To UBound(vnt_RetDomainArray)
                     ' Reset per domain so an existing computer list counts as success. A domain is
                     ' skipped and logged only when its list is missing and saving it fails.
@@ -48,7 +48,7 @@ Partial Friend Class ReportExportForm
                         lstr_ComputerList = "tblProfileComputerList"
                     End If
                     If Me.RecordExists("SELECT [Profile Name] FROM " & lstr_ComputerList & " WHERE [Profile Name] = " _
-                    & DataAccessHelper.Quotes(gstr_ScanProfileName) & " AND [Domain Name] = " & DataAccessHelper.Quotes(vnt_RetDomainArray(lgnum_count)), gstrmain_profile) = False Then
+                    & mGlob.Quotes(gstr_ScanProfileName) & " AND [Domain Name] = " & mGlob.Quotes(vnt_RetDomainArray(lgnum_count)), gstrmain_profile) = False Then
                         profileflg = DataAccessHelper.SaveComputerListForScanProfile(gstrmain_profile, gstr_ScanProfileName, gEnm_ComputerListOption, vnt_RetDomainArray(lgnum_count), _dataHandler.Gstr_TableTimeStamp)
                     End If
                     If profileflg = True Then
@@ -61,7 +61,7 @@ Partial Friend Class ReportExportForm
                             Me.ExportProfileComputers(gstrmain_profile, _taskName, gstr_Resource, gstr_ReportName, vnt_RetDomainArray(lgnum_count), gstr_ScanProfileName, gEnm_ComputerListOption, gstr_ExportInclude, gstr_ExportFormat, gstr_PrintInclude, gstr_PrinterName, gstr_emailInclude, gstr_emailSMTPServer, gstr_emailToAddress, gstr_emailFromAddress, gstr_emailBody, gstr_emailAttachment, gstr_emailSubject, gstr_emailOption)
                         End If
                     Else
-                        DataAccessHelper.WriteToLogFile(DataAccessHelper.ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), 0, "No computers were found in the " & DataAccessHelper.Quotes(vnt_RetDomainArray(lgnum_count)) & " domain for " & DataAccessHelper.Quotes(gstr_ScanProfileName) & " profile.", "Schedule", "PrepareStandardReportData", gstr_ScheduleName)
+                        DataAccessHelper.WriteToLogFile(DataAccessHelper.ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), 0, "No computers were found in the " & mGlob.Quotes(vnt_RetDomainArray(lgnum_count)) & " domain for " & mGlob.Quotes(gstr_ScanProfileName) & " profile.", "Schedule", "PrepareStandardReportData", gstr_ScheduleName)
                     End If
                 Next
             End If
@@ -84,7 +84,7 @@ ErrHandle:
     ''' Collects and exports one report for a whole domain, or for one host when the scope is
     ''' "DOMAIN\HOST".
     ''' </summary>
-    Private Sub ExportDomainResource(ByRef gstrmain_profile As String, ByRef gstr_TaskName As String, ByRef gstr_Resource As String, ByRef gstr_ReportName As String, ByRef gstr_Scope As String, ByRef gnum_DomainOption As Short, ByRef gstr_DomainList As String, ByRef gEnm_ComputerListOption As DataAccessHelper.ComputerListOptions, ByRef gstr_ExportInclude As String, ByRef gstr_ExportFormat As String, ByRef gstr_PrintInclude As String, ByRef gstr_PrinterName As String, ByVal gstr_emailInclude As String, ByVal gstr_emailSMTPServer As String, ByVal gstr_emailToAddress As String, ByVal gstr_emailFromAddress As String, ByVal gstr_emailBody As String, ByVal gstr_emailAttachment As String, ByVal gstr_emailSubject As String, ByVal gstr_emailOption As String)
+    Private Sub ExportDomainResource(ByRef gstrmain_profile As String, ByRef gstr_TaskName As String, ByRef gstr_Resource As String, ByRef gstr_ReportName As String, ByRef gstr_Scope As String, ByRef gnum_DomainOption As Short, ByRef gstr_DomainList As String, ByRef gEnm_ComputerListOption As mVariables.ScanProfileTypeEnum, ByRef gstr_ExportInclude As String, ByRef gstr_ExportFormat As String, ByRef gstr_PrintInclude As String, ByRef gstr_PrinterName As String, ByVal gstr_emailInclude As String, ByVal gstr_emailSMTPServer As String, ByVal gstr_emailToAddress As String, ByVal gstr_emailFromAddress As String, ByVal gstr_emailBody As String, ByVal gstr_emailAttachment As String, ByVal gstr_emailSubject As String, ByVal gstr_emailOption As String)
         ' Errors are skipped and execution continues. A failed Collect leaves blnstatus False and
         ' the grid unfilled, yet the export and mail below still run.
         On Error Resume Next
@@ -198,7 +198,7 @@ ErrHandle:
     ''' Collects and exports one report per computer stored for the profile and domain in
     ''' tblProfileComputerList.
     ''' </summary>
-    Private Sub ExportProfileComputers(ByRef gstrmain_profile As String, ByRef gstr_TaskName As String, ByRef gstr_Resource As String, ByRef gstr_ReportName As String, ByRef gstr_DomainName As String, ByRef gstr_ScanProfileName As String, ByRef gEnm_ComputerListOption As DataAccessHelper.ComputerListOptions, ByRef gstr_ExportInclude As String, ByRef gstr_ExportFormat As String, ByRef gstr_PrintInclude As String, ByRef gstr_PrinterName As String, ByVal gstr_emailInclude As String, ByVal gstr_emailSMTPServer As String, ByVal gstr_emailToAddress As String, ByVal gstr_emailFromAddress As String, ByVal gstr_emailBody As String, ByVal gstr_emailAttachment As String, ByVal gstr_emailSubject As String, ByVal gstr_emailOption As String)
+    Private Sub ExportProfileComputers(ByRef gstrmain_profile As String, ByRef gstr_TaskName As String, ByRef gstr_Resource As String, ByRef gstr_ReportName As String, ByRef gstr_DomainName As String, ByRef gstr_ScanProfileName As String, ByRef gEnm_ComputerListOption As mVariables.ScanProfileTypeEnum, ByRef gstr_ExportInclude As String, ByRef gstr_ExportFormat As String, ByRef gstr_PrintInclude As String, ByRef gstr_PrinterName As String, ByVal gstr_emailInclude As String, ByVal gstr_emailSMTPServer As String, ByVal gstr_emailToAddress As String, ByVal gstr_emailFromAddress As String, ByVal gstr_emailBody As String, ByVal gstr_emailAttachment As String, ByVal gstr_emailSubject As String, ByVal gstr_emailOption As String)
         On Error Resume Next
         Dim blnstatus As Boolean
         Dim lbln_PrinterFound As Boolean
@@ -248,18 +248,18 @@ ErrHandle:
         If DataAccessHelper.BackEndDatabase = 0 Then
             lConnection = CreateObject("ADODB.Connection")
             lRecordset = CreateObject("ADODB.Recordset")
-            lbln_Connected = DataAccessHelper.OpenConnection(lConnection, gstrmain_profile)
+            lbln_Connected = mGlob.OpenConnection(lConnection, gstrmain_profile)
             If lbln_Connected Then
                 ' Forward-only, read-only server cursor, so the hosts are read in a single pass
                 ' using MoveNext only.
-                lbln_RecordsetOpened = DataAccessHelper.OpenRecordSet(lRecordset, "SELECT * FROM [tblProfileComputerList] WHERE [Profile Name] = " & DataAccessHelper.Quotes(gstr_ScanProfileName) & "AND [Domain Name] = " & DataAccessHelper.Quotes(gstr_DomainName), lConnection, DataAccessHelper.CursorTypeEnum.adOpenForwardOnly, DataAccessHelper.LockTypeEnum.adLockReadOnly, DataAccessHelper.CursorLocationEnum.adUseServer)
+                lbln_RecordsetOpened = mGlob.OpenRecordSet(lRecordset, "SELECT * FROM [tblProfileComputerList] WHERE [Profile Name] = " & mGlob.Quotes(gstr_ScanProfileName) & "AND [Domain Name] = " & mGlob.Quotes(gstr_DomainName), lConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseServer)
             End If
         Else
-            lbln_Connected = DataAccessHelper.OpenDBConnectionEx(lConnection, gstrmain_profile)
+            lbln_Connected = mGlob.OpenDBConnectionEx(lConnection, gstrmain_profile)
             If lbln_Connected Then
                 ' The table name must carry the same prefix and timestamp as the table
                 ' ProcessDomainComputers checks and fills.
-                lbln_RecordsetOpened = DataAccessHelper.OpenRecordsetEx(lConnection, lRecordset, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName() & _dataHandler.Gstr_TableTimeStamp & "tblProfileComputerList] WHERE [Profile Name] = " & DataAccessHelper.Quotes(gstr_ScanProfileName) & "AND [Domain Name] = " & DataAccessHelper.Quotes(gstr_DomainName))
+                lbln_RecordsetOpened = mGlob.OpenRecordsetEx(lConnection, lRecordset, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName() & _dataHandler.Gstr_TableTimeStamp & "tblProfileComputerList] WHERE [Profile Name] = " & mGlob.Quotes(gstr_ScanProfileName) & "AND [Domain Name] = " & mGlob.Quotes(gstr_DomainName))
             End If
         End If
         If lbln_Connected Then
@@ -336,8 +336,8 @@ ErrHandle:
         ' Reached on every path after the printer check, including when the connection or
         ' recordset failed to open.
         Dirobj = Nothing
-        DataAccessHelper.CloseRecordset(lRecordset, True)
-        DataAccessHelper.CloseConnection(lConnection)
+        mGlob.CloseRecordset(lRecordset, True)
+        mGlob.CloseConnection(lConnection)
     End Sub
 
 #End Region

@@ -43,11 +43,11 @@ Partial Friend Class ReportExportForm
             drSchedule.CursorLocation = 3
             ' TaskName matching ignores case because both sides are lowercased. Cursor 3 is
             ' adUseClient, opened forward-only and read-only (0, 1).
-            drSchedule.Open("Select * from tblSchedules Where lcase(TaskName)=" & DataAccessHelper.Quotes(LCase(FullFileName)) & " And  [STab]=" & DataAccessHelper.Quotes(strScheduleTab), _connection, 0, 1)
+            drSchedule.Open("Select * from tblSchedules Where lcase(TaskName)=" & mGlob.Quotes(LCase(FullFileName)) & " And  [STab]=" & mGlob.Quotes(strScheduleTab), _connection, 0, 1)
         Else
             ' The SQL Server path lowercases with LOWER in place of Access's lcase, and prefixes
             ' the table name from GetSQLTablesName.
-            DataAccessHelper.OpenRecordsetEx_WithLocation(_connection, drSchedule, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "InfotblSchedules] Where LOWER(TaskName)=" & DataAccessHelper.Quotes(LCase(FullFileName)) & " And  [STab]=" & DataAccessHelper.Quotes(strScheduleTab), DataAccessHelper.CursorLocationEnum.adUseClient)
+            DataAccessHelper.OpenRecordsetEx_WithLocation(_connection, drSchedule, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "InfotblSchedules] Where LOWER(TaskName)=" & mGlob.Quotes(LCase(FullFileName)) & " And  [STab]=" & mGlob.Quotes(strScheduleTab), mGlob.CursorLocationEnum.adUseClient)
         End If
         While drSchedule.EOF = False
             LblStatus.Text = "Collecting..."
@@ -101,14 +101,14 @@ Partial Friend Class ReportExportForm
                     ' When GetScanOption returns 1, the stored host list for this domain is
                     ' deleted and saved again before Collect receives that option.
                     If rtnVal = 1 Then
-                        DeleteTableRows("tblDomainSummaryHostsList", obj_DataHandler.DbName(obj_DataHandler.GStr_Resource), "lcase([Domain Name]) = " & DataAccessHelper.Quotes(LCase(obj_DataHandler.GStr_Domain)))
+                        DeleteTableRows("tblDomainSummaryHostsList", obj_DataHandler.DbName(obj_DataHandler.GStr_Resource), "lcase([Domain Name]) = " & mGlob.Quotes(LCase(obj_DataHandler.GStr_Domain)))
                         SaveDomainSummaryHosts(obj_DataHandler.GStr_Domain, obj_DataHandler.GStr_Resource)
                     End If
                 Else
                     If rtnVal = 1 Then
                         ' The SQL table name joins the prefix, the table timestamp and
                         ' "tblDomainSummaryHostsList" inside one pair of brackets.
-                        ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & obj_DataHandler.Gstr_TableTimeStamp & "tblDomainSummaryHostsList" & "]", obj_DataHandler.SingleSQLDbName(obj_DataHandler.GStr_Resource), "LOWER([Domain Name]) = " & DataAccessHelper.Quotes(LCase(obj_DataHandler.GStr_Domain)))
+                        ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & obj_DataHandler.Gstr_TableTimeStamp & "tblDomainSummaryHostsList" & "]", obj_DataHandler.SingleSQLDbName(obj_DataHandler.GStr_Resource), "LOWER([Domain Name]) = " & mGlob.Quotes(LCase(obj_DataHandler.GStr_Domain)))
                         SaveDomainSummaryHosts(obj_DataHandler.GStr_Domain, obj_DataHandler.GStr_Resource)
                     End If
                 End If
@@ -117,7 +117,7 @@ Partial Friend Class ReportExportForm
                 Dim rtnVal As Int16 = 0
                 rtnVal = GetScanOption(obj_DataHandler.GStr_Domain, obj_DataHandler.GStr_Tab, _taskName)
                 If rtnVal = 1 Then
-                    DeleteTableRows("tblDomainSummaryHostsList", obj_DataHandler.DbName(obj_DataHandler.GStr_Resource), "lcase([Domain Name]) = " & DataAccessHelper.Quotes(LCase(obj_DataHandler.GStr_Domain)))
+                    DeleteTableRows("tblDomainSummaryHostsList", obj_DataHandler.DbName(obj_DataHandler.GStr_Resource), "lcase([Domain Name]) = " & mGlob.Quotes(LCase(obj_DataHandler.GStr_Domain)))
                     SaveDomainSummaryHosts(obj_DataHandler.GStr_Domain, obj_DataHandler.GStr_Resource)
                 End If
                 objData.ConnectionMGRObject = Nothing
@@ -145,7 +145,7 @@ Partial Friend Class ReportExportForm
                 End If
                 strTargetName = ""
                 only_Host = ""
-                If Not DataAccessHelper.ISEmpty(_auditLabel) Then
+                If Not mGlob.ISEmpty(_auditLabel) Then
                     only_Host = _auditLabel
                     ' E.g. domain "CORP", label "HR" and file "Perms" give "CORP (HR)-Perms".
                     strTargetName = str_Domain & " (" & _auditLabel & ")" & "-" & _dataHandler.GStr_FileName
@@ -163,7 +163,7 @@ Partial Friend Class ReportExportForm
                 End If
                 strTargetName = ""
                 only_Host = ""
-                If Not DataAccessHelper.ISEmpty(_auditLabel) Then
+                If Not mGlob.ISEmpty(_auditLabel) Then
                     only_Host = _auditLabel
                     strTargetName = str_Domain & " (" & _auditLabel & ")" & "-" & _dataHandler.GStr_FileName
                 Else

@@ -1,4 +1,3 @@
-<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Class ReportExportForm
     Inherits System.Windows.Forms.Form
 

@@ -15,18 +15,18 @@ Public Class FennodexProgressControl
 
     Public Sub Initialize()
 
-        frmExporter.fennodexProgBar.ColumnCount = 0
-        frmExporter.fennodexProgBar.RowCount = 1
-        frmExporter.fennodexProgBar.ColumnCount = 50
-        frmExporter.fennodexProgBar.Rows(0).Height = frmExporter.fennodexProgBar.Height
-        frmExporter.fennodexProgBar.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
-        frmExporter.fennodexProgBar.DefaultCellStyle.BackColor = frmExporter.fennodexProgBar.BackgroundColor
-        frmExporter.fennodexProgBar.AllowUserToResizeColumns = False
-        frmExporter.fennodexProgBar.AllowUserToResizeRows = False
-        frmExporter.fennodexProgBar.CellBorderStyle = DataGridViewCellBorderStyle.None
+        My.Forms.ReportExportForm.fennodexProgBar.ColumnCount = 0
+        My.Forms.ReportExportForm.fennodexProgBar.RowCount = 1
+        My.Forms.ReportExportForm.fennodexProgBar.ColumnCount = 50
+        My.Forms.ReportExportForm.fennodexProgBar.Rows(0).Height = My.Forms.ReportExportForm.fennodexProgBar.Height
+        My.Forms.ReportExportForm.fennodexProgBar.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
+        My.Forms.ReportExportForm.fennodexProgBar.DefaultCellStyle.BackColor = My.Forms.ReportExportForm.fennodexProgBar.BackgroundColor
+        My.Forms.ReportExportForm.fennodexProgBar.AllowUserToResizeColumns = False
+        My.Forms.ReportExportForm.fennodexProgBar.AllowUserToResizeRows = False
+        My.Forms.ReportExportForm.fennodexProgBar.CellBorderStyle = DataGridViewCellBorderStyle.None
 
         ' The middle cell shows the percentage text.
-        frmExporter.fennodexProgBar.Columns(25).Width = 25
+        My.Forms.ReportExportForm.fennodexProgBar.Columns(25).Width = 25
     End Sub
 
     Private cntr As Integer
@@ -50,14 +50,14 @@ Public Class FennodexProgressControl
 
             If cntr > 0 Then
                 For i As Integer = 0 To cntr - 1
-                    frmExporter.fennodexProgBar.Rows(0).Cells(i).Style.BackColor = Drawing.Color.DarkBlue
+                    My.Forms.ReportExportForm.fennodexProgBar.Rows(0).Cells(i).Style.BackColor = Drawing.Color.DarkBlue
                 Next
-                frmExporter.fennodexProgBar.Rows(0).Cells(25).Value = cntr * 2
+                My.Forms.ReportExportForm.fennodexProgBar.Rows(0).Cells(25).Value = cntr * 2
                 ' Repaints only when the shown percentage changes.
-                If OldCntr <> cntr * 2 Then OldCntr = cntr * 2 : frmExporter.fennodexProgBar.Refresh()
+                If OldCntr <> cntr * 2 Then OldCntr = cntr * 2 : My.Forms.ReportExportForm.fennodexProgBar.Refresh()
                 ' The middle cell is now filled dark blue, so its text turns white.
-                If cntr = 25 Then frmExporter.fennodexProgBar.Rows(0).Cells(25).Style.ForeColor = Drawing.Color.White
-                If cntr = 50 Then frmExporter.fennodexProgBar.Rows(0).Cells(25).Value = String.Empty
+                If cntr = 25 Then My.Forms.ReportExportForm.fennodexProgBar.Rows(0).Cells(25).Style.ForeColor = Drawing.Color.White
+                If cntr = 50 Then My.Forms.ReportExportForm.fennodexProgBar.Rows(0).Cells(25).Value = String.Empty
             End If
         Catch ex As Exception
         End Try
