@@ -40,7 +40,7 @@ Partial Class ReportExportForm
 
         With _dataHandler
             ' Clearing the columns gives the report a fresh grid layout.
-            .GFrm.Grd1.ColumnCount = 0
+            .GFrm.ReportGrid.ColumnCount = 0
             .GStr_Resource = "Vulnerabilities"
             ReportExportPath = .Gstr_ExportPath
 

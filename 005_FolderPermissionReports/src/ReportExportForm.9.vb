@@ -37,7 +37,7 @@ Partial Friend Class ReportExportForm
             End If
         End If
         Dim obj_DataHandler As DataHandler = _dataHandler
-        obj_DataHandler.GFrm.Grd1.ColumnCount = 0
+        obj_DataHandler.GFrm.ReportGrid.ColumnCount = 0
         If DataAccessHelper.BackEndDatabase = 0 Then
             drSchedule = CreateObject("ADODB.RecordSet")
             drSchedule.CursorLocation = 3
