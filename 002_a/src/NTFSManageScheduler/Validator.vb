@@ -10,15 +10,12 @@ Imports System.Drawing.Printing
 Imports Pelvera.ReportServices
 
 Imports NTFSSecurityManagementSuite = Pelvera.NTFSSecurityManagementSuite
-Imports NTFSSecurityManagementSuiteCommon = Pelvera.NTFSSecurityManagementSuite.Common
-Imports NTFSManagerAnalyser = Pelvera.NTFSManager.Analyser
 Imports NTFSAuditorAnalyser = Pelvera.NTFSAuditor.Analyser
 
-Namespace NTFSManageScheduler
-Partial Class Validator
+Namespace NTFSManagerSchedule
+Partial Class LTGFg
     Inherits System.Windows.Forms.Form
 
-    Dim ad As NTFSManagerAnalyser.DataHandler
 
     ''' <summary>
     ''' Loads the saved grant task named by scheduleName, scheduleGroup and scheduleKey from

@@ -17,19 +17,12 @@ Partial Friend Class LTGFg
 	Friend WithEvents DataGridViewTextBoxColumn4 As System.Windows.Forms.DataGridViewTextBoxColumn
 #End Region
 
-	Dim blnInUse As Boolean
-	Dim strCheckType As String
-	Dim objADOConnectionExport As Object
-	Dim blnStartFlag As Boolean
-	Dim objADORecordsetExport As Object
-	Dim objExport As NTFSManagerAnalyser.DataHandler
 	Dim objReportExport As NTFSAuditorManager.DataHandler
 	Dim strReportName As String
 	Dim strCommandExport As String
 	Dim intReportType As Short
 	Dim intCount As Short
 	Dim blnResult As Boolean
-	Dim strTaskName As String
 	Dim strTaskCriteria As String
 	Dim strRunDate As String
 	Dim FennodexProg As FennodexProgressControl
@@ -233,17 +226,17 @@ Partial Friend Class LTGFg
 		' after a failed grant, revoke or export.
 		On Error Resume Next
 		' quit if not supposed to be a scheduled task
-		If Not blnStartFlag Then
+		If Not ab Then
 			End
 		End If
 
 		' quit if this routine has already been run
-		If blnInUse Then Exit Sub
+		If y Then Exit Sub
 		' Activated fires every time the window regains focus, so this flag is set before any work
 		' to keep the task from running twice.
-		blnInUse = True
+		y = True
 
-		WriteToLogFile(NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), 0, "Schedule Start - " & strTaskName, "Schedule", "Activate", Nothing)
+		WriteToLogFile(NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), 0, "Schedule Start - " & Bf09OZ, "Schedule", "Activate", Nothing)
 
 		' The status boxes are read-only displays, so their text caret is hidden.
 		HideCaret(txtStatus.Handle.ToInt32)
@@ -254,12 +247,12 @@ Partial Friend Class LTGFg
 		If BackEndDatabase = 0 Then
 			' Both back ends compare in lower case, so the task name matches regardless of how it
 			' was typed.
-			objADORecordsetExport.Open("Select * From tblManagerScheduledReports Where lcase(TaskName) = " & Quotes(LCase(strTaskName)), objADOConnectionExport, 0, 1)
+			ac.Open("Select * From tblManagerScheduledReports Where lcase(TaskName) = " & Quotes(LCase(Bf09OZ)), aa, 0, 1)
 		Else
-			objADORecordsetExport.Open("Select * From [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "InfotblManagerScheduledReports] Where LOWER(TaskName) = " & Quotes(LCase(strTaskName)), objADOConnectionExport, 0, 1)
+			ac.Open("Select * From [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "InfotblManagerScheduledReports] Where LOWER(TaskName) = " & Quotes(LCase(Bf09OZ)), aa, 0, 1)
 		End If
 
-		objExport = New NTFSManagerAnalyser.DataHandler
+		ad = New NTFSManagerAnalyser.DataHandler
 
 		' These connection settings are copied in before the grant or revoke step runs.
 		NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase
@@ -268,7 +261,7 @@ Partial Friend Class LTGFg
 		NTFSSecurityManagementSuiteCommon.ADConnectionManager.SQLServerUserPassword = SQLServerUserPassword
 		NTFSSecurityManagementSuiteCommon.ADConnectionManager.CurrentAuthMode = CurrentAuthMode
 
-		With objExport
+		With ad
 			.GStr_Interactive = "N"
 			.GFrm = Me
 			.GGrid = Grd1
@@ -276,27 +269,27 @@ Partial Friend Class LTGFg
 
 		' A check type other than these two does no work, but start and end are still logged and
 		' the window still closes.
-		Select Case strCheckType
+		Select Case z
 			Case "Grant Permissions"
 				If BackEndDatabase = 1 Then
 					' The table stamp is 14 characters: an 8-digit date followed by a 6-digit
 					' time.
-					objExport.Gstr_TableTimeStamp = Format(Today, "yyyyMMdd").Trim() & Format(TimeOfDay, "hhmmss")
+					ad.Gstr_TableTimeStamp = Format(Today, "yyyyMMdd").Trim() & Format(TimeOfDay, "hhmmss")
 					SQLExportTimeStamp = DateTime.Now.ToString()
 				End If
 				ApplySecurity()
-				CreateReportFromSQLtoExcel(objExport.Gstr_ExportPath)
+				CreateReportFromSQLtoExcel(ad.Gstr_ExportPath)
 			Case "Revoke Permissions"
 				If BackEndDatabase = 1 Then
-					objExport.Gstr_TableTimeStamp = Format(Today, "yyyyMMdd").Trim() & Format(TimeOfDay, "hhmmss")
+					ad.Gstr_TableTimeStamp = Format(Today, "yyyyMMdd").Trim() & Format(TimeOfDay, "hhmmss")
 					SQLExportTimeStamp = DateTime.Now.ToString()
 				End If
 				RevokeSecurity()
-				CreateReportFromSQLtoExcel(objExport.Gstr_ExportPath)
+				CreateReportFromSQLtoExcel(ad.Gstr_ExportPath)
 		End Select
-		objExport = Nothing
+		ad = Nothing
 
-		WriteToLogFile(NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), 0, "Schedule End - " & strTaskName, "Schedule", "Activate", Nothing)
+		WriteToLogFile(NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), 0, "Schedule End - " & Bf09OZ, "Schedule", "Activate", Nothing)
 		' Closing the window ends the unattended run.
 		Me.Close()
 	End Sub

@@ -17,7 +17,7 @@ Imports Pelvera.ReportServices
 #End Region
 
 Namespace NTFSManagerSchedule
-Partial Friend Class NTFSSecurityManagementSuiteSchedule
+Partial Friend Class LTGFg
     Inherits System.Windows.Forms.Form
 
 #Region "Variables"
@@ -26,19 +26,11 @@ Partial Friend Class NTFSSecurityManagementSuiteSchedule
     Dim z As String
     Dim aa As Object
     Dim ab As Boolean
-    Dim ac As Object
     Dim ae As NTFSAuditorManager.DataHandler
-    Dim ai As Boolean
-    Dim Bf09OZ As String
-    Dim VrvXX As FennodexProgressControl
     Dim ci5Zn As Short
     Dim IE2ylZ As Boolean
     Dim am As Boolean
 
-    Public WithEvents fennodexProgBar As System.Windows.Forms.DataGridView
-    Public WithEvents txtFolderName As System.Windows.Forms.TextBox
-    Public WithEvents txtStatus As System.Windows.Forms.TextBox
-    Public WithEvents LblStatus As System.Windows.Forms.Label
 
 #End Region
 
@@ -49,7 +41,7 @@ Partial Friend Class NTFSSecurityManagementSuiteSchedule
         ai = True
         ci5Zn = 0
 
-        ae.CheckDb("ViewReport")
+        objDH.CheckDb("ViewReport")
 
         Bf09OZ = Command()
 

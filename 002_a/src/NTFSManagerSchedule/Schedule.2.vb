@@ -21,7 +21,7 @@ Imports System.Threading.Thread
 Imports System.Net.Mail
 
 Namespace NTFSManagerSchedule
-Partial Friend Class Schedule
+Partial Friend Class LTGFg
     Inherits System.Windows.Forms.Form
 
 

@@ -1,7 +1,7 @@
 Imports NTFSSecurityManagementSuiteCommon
 
 Namespace NTFSManagerSchedule
-Partial Class Schedule
+Partial Class LTGFg
     Inherits Form
 
 #Region " Private Methods "

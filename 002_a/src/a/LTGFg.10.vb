@@ -3,7 +3,7 @@ Imports NTFSAuditorAnalyser
 Imports NTFSSecurityManagementSuiteCommon
 Imports Pelvera.ReportServices
 
-Namespace a
+Namespace NTFSManagerSchedule
 Partial Friend Class LTGFg
     Inherits Form
 

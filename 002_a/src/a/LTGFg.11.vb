@@ -1,5 +1,5 @@
 Imports NTFSSecurityManagementSuiteCommon
-Namespace a
+Namespace NTFSManagerSchedule
 Partial Friend Class LTGFg
     Inherits System.Windows.Forms.Form
 

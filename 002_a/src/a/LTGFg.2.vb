@@ -1,12 +1,10 @@
-Namespace a
+Namespace NTFSManagerSchedule
 Partial Friend Class LTGFg
     Inherits System.Windows.Forms.Form
 
 #Region "Variable Declaration"
 
     Dim ai As Boolean
-    Public WithEvents txtFolderName As System.Windows.Forms.TextBox
-    Public WithEvents txtStatus As System.Windows.Forms.TextBox
 #End Region
 
 #Region "Function ExportasCSVUsingdatatable"

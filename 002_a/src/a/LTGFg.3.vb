@@ -4,7 +4,7 @@ Imports Microsoft.Win32
 Imports VB = Microsoft.VisualBasic
 Imports NTFSSecurityManagementSuiteCommon
 
-Namespace a
+Namespace NTFSManagerSchedule
 Partial Friend Class LTGFg
     Inherits System.Windows.Forms.Form
     Dim ad As DataHandler

@@ -1,6 +1,6 @@
 Imports NTFSSecurityManagementSuiteCommon
 
-Namespace a
+Namespace NTFSManagerSchedule
 Partial Friend Class LTGFg
     Inherits System.Windows.Forms.Form
 

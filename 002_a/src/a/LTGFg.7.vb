@@ -4,7 +4,7 @@ Imports Pelvera.NTFSSecurityManagementSuite.Common
 Imports Pelvera.NTFSManager.Analyser
 Imports Pelvera.NTFSAuditor.Analyser
 
-Namespace a
+Namespace NTFSManagerSchedule
 Partial Friend Class LTGFg
     Inherits System.Windows.Forms.Form
 

@@ -3,14 +3,12 @@ Option Explicit On
 Imports VB = Microsoft.VisualBasic
 Imports System.IO
 Imports NTFSSecurityManagementSuiteCommon
-Namespace a
+Namespace NTFSManagerSchedule
 Partial Friend Class LTGFg
     Inherits System.Windows.Forms.Form
 
-    Public WithEvents Grd1 As System.Windows.Forms.DataGridView
 
     Private VrvXX As NTFSManagerSchedule.FennodexProgressControl 'used for progress bar
-    Public Property ValidatorInfo As ValidatorStreamInfo
 
 
     Private Sub RunRevokePermissionsTask()

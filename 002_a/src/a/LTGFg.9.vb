@@ -3,7 +3,7 @@ Imports NTFSManagerAnalyser
 Imports NTFSSecurityManagementSuiteCommon
 Imports Pelvera.ReportServices
 
-Namespace a
+Namespace NTFSManagerSchedule
 Partial Friend Class LTGFg
     Inherits System.Windows.Forms.Form
 
