@@ -27,15 +27,15 @@ Partial Public Class PermissionManager
             lStrSQL = "Delete from [tblManagerReports]"
             ' The Access backend uses a local data file. The other backend opens a connection
             ' keyed to this computer's name.
-            If ADConnectionManager.BackEndDatabase = DataBaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Dim strPath = "PermissionManager.dat"
-                lBlnRetVal = Db.OpenConnection(GobjConn, mGlob.CurrentPath(strPath, True))
+                lBlnRetVal = mGlob.OpenConnection(GobjConn, mGlob.CurrentPath(strPath, True))
                 GobjConn.Execute(lStrSQL)
-                Db.CloseConnection(GobjConn)
+                mGlob.CloseConnection(GobjConn)
             Else
-                lBlnRetVal = Db.OpenDBConnectionEx(GobjConn, "NTFSSecurityManager-" & My.Computer.Name)
+                lBlnRetVal = mGlob.OpenDBConnectionEx(GobjConn, "NTFSSecurityManager-" & My.Computer.Name)
                 GobjConn.Execute(lStrSQL)
-                Db.CloseDBConnectionEx(GobjConn)
+                mGlob.CloseDBConnectionEx(GobjConn)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -257,7 +257,7 @@ Partial Public Class PermissionManager
             End If
         Finally
             If (IntPtr.Zero <> bufPtr) Then
-                lx(bufPtr)
+                NetApiBufferFree(bufPtr)
             End If
 
         End Try
@@ -288,7 +288,7 @@ Partial Public Class PermissionManager
                 If lstrCount <= 3 Then
                     GetSharesFromHost(CurrentPathDir)
                 Else
-                    CheckandapplyInheritance(CurrentPathDir)
+                    Allowrootfolderpermission(CurrentPathDir)
                 End If
             Else
             End If
@@ -333,7 +333,7 @@ Partial Public Class PermissionManager
                     'Preparing the UNC path with the parsed local path
                     lstrNewPath = Path.Combine(lstrhost, lstrLocalPath)
                     'Apply the available share inheritance
-                    CheckandapplyInheritance(lstrNewPath)
+                    Allowrootfolderpermission(lstrNewPath)
                 Else
                     ' The label is reached in two ways: when the path does not exist, or when
                     ' no disk share matched or the share list was empty. Both are reported as
@@ -483,9 +483,9 @@ ErrorHandler:
         ' A path that exists as a directory never takes the file branch. This sub has no Try,
         ' so any exception goes to the caller.
         If Directory.Exists(SharedFolder) Then
-            RemoveSelectedModifierAccountstoRemovefromDir()
+            RemoveSelectedModifierAccountstoRemoveforDir()
         ElseIf File.Exists(SharedFolder) Then
-            RemoveSelectedModifierAccountstoRemovefromFile()
+            RemoveSelectedModifierAccountstoRemoveforFile()
         Else
             IsErrorFreeStatus = False
             If Not ErrorDescription.Contains(CStr(SharedFolder & " not found")) Then
@@ -537,8 +537,8 @@ ErrorHandler:
                 ' An account whose SID cannot be resolved is reported and skipped, while the
                 ' remaining accounts are still added.
                 If cRFmT <> String.Empty Then ' Checking whether the sid value is aquired for the account
-                    If NA1eq(SharedFolder, ku) = False Then ' Checking whether the domains around the share path and the user account is equivalent
-                        If qd(SharedFolder, ku) = False Then 'Checking whether a trust relationship exists between the domains
+                    If CheckUserandShareDomainName(SharedFolder, ku) = False Then ' Checking whether the domains around the share path and the user account is equivalent
+                        If CheckTrustedDomain(SharedFolder, ku) = False Then 'Checking whether a trust relationship exists between the domains
                             ' A domain mismatch without trust is only a warning.
                             ' IsErrorFreeStatus is left unchanged and the rule is still added.
                             ErrorDescription.Add("The domains for the share path """ & SharedFolder & """ and the user name """ & ku & """ are different. The account will be displayed as SID only if the appropriate trust relationship does not exist between the domains. ") 'Consolidating the error massage
@@ -558,7 +558,7 @@ ErrorHandler:
                     WriteToLog(Err.Number, CStr("Unable to add the account " & """" & ku & """" & " to the directory " & """" & SharedFolder & """" & " permission list."), "DataCom-Permission Manager", "AddSelectedModifierAccountsforDir")
                 End If
             Next
-            mc(nffyr, fpE) 'Calling mc() to set the permission
+            setDirectoryController(nffyr, fpE) 'Calling setDirectoryController() to set the permission
             If IslocalDrive Then 'Checking the selected path is LOCAL or NETWORK, if it is a local then skip the share based security settings
             Else
                 'Checking whether their is any permission change for the share permission while modifying the permission of the folder
