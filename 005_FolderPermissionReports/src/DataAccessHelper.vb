@@ -136,6 +136,19 @@ Public Module DataAccessHelper
     End Function
 
     ''' <summary>
+    ''' The part of a standard report name after its resource, split at the first hyphen
+    ''' ("Users and Groups-Group-Members" gives "Group-Members"); a name without one is its own.
+    ''' </summary>
+    Public Sub GetRootCategory_For_StandardReports(ByVal strReportName As String, ByRef strRootName As String)
+        If strReportName.Contains("-") Then strRootName = Split(strReportName, "-", 2)(1) Else strRootName = strReportName
+    End Sub
+
+    ''' <summary>The category part of a report name, before its first hyphen.</summary>
+    Public Sub GetCategoryForReports(ByVal strReportName As String, ByRef strCategory As String)
+        strCategory = Split(strReportName, "-", 2)(0)
+    End Sub
+
+    ''' <summary>
     ''' The auditor's collector for a resource ("User", "Resource", "Domain"…), created by its
     ''' ProgId Name_NET.Name.
     ''' </summary>
