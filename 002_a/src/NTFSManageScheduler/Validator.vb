@@ -71,13 +71,13 @@ Partial Class LTGFg
         item = String.Empty
         ' When au returns False, nothing is loaded, applied or logged and control drops straight
         ' to the cleanup at L0.
-        If au(scheduleName, scheduleGroup, scheduleKey, scheduleData, settingsSource) Then
-            ba(scheduleName, scheduleGroup, scheduleKey, folderPaths, settingsSource)
-            WGR1B(scheduleName, scheduleGroup, scheduleKey, accounts, settingsSource)
-            bb(scheduleName, scheduleGroup, scheduleKey, permissions, settingsSource)
-            sUmY1Z(scheduleName, scheduleGroup, scheduleKey, aceType, settingsSource)
-            bc(scheduleName, scheduleGroup, scheduleKey, applyOnto, applyImmediate, settingsSource)
-            bd(scheduleName, scheduleGroup, scheduleKey, resetAll, resetExisting, addWithExisting, removeChildExplicit, includeDescendants, allowInheritance, copyInheritance, removeInheritance, settingsSource)
+        If PrepareSharedFoldersList(scheduleName, scheduleGroup, scheduleKey, scheduleData, settingsSource) Then
+            PrepareSharedFolders(scheduleName, scheduleGroup, scheduleKey, folderPaths, settingsSource)
+            PrepareAccountsList(scheduleName, scheduleGroup, scheduleKey, accounts, settingsSource)
+            PreparePermissionsList(scheduleName, scheduleGroup, scheduleKey, permissions, settingsSource)
+            PrepareAceType(scheduleName, scheduleGroup, scheduleKey, aceType, settingsSource)
+            PrepareApplyonto(scheduleName, scheduleGroup, scheduleKey, applyOnto, applyImmediate, settingsSource)
+            PrepareApplyRules(scheduleName, scheduleGroup, scheduleKey, resetAll, resetExisting, addWithExisting, removeChildExplicit, includeDescendants, allowInheritance, copyInheritance, removeInheritance, settingsSource)
             analyser = New NTFSManagerAnalyser.PermissionAnalyser
             analyser.GObj_DataHandler = ad
             ' ad must already be set: if it is Nothing, this line raises and the handler logs it.

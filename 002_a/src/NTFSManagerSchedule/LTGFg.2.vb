@@ -20,7 +20,7 @@ Partial Class LTGFg
         Dim objRecset = Nothing
         Dim intRSCounter As Int16
         Try
-            If BackEndDatabase = BACKEND.Access Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConn = CreateObject("ADODB.Connection")
                 objConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & DBPath)
             Else
@@ -33,7 +33,7 @@ Partial Class LTGFg
             ' A late-bound State of zero means the connection is closed, and then nothing is read
             ' and the outputs stay unchanged.
             If objConn.State Then
-                If BackEndDatabase = BACKEND.Access Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRecset = CreateObject("ADODB.Recordset")
                     objRecset.CursorLocation = 3 'adUseClient
                     ' 0 and 1 are the ADO forward-only cursor and read-only lock, which are enough
@@ -87,7 +87,7 @@ Partial Class LTGFg
         Dim objRecset = Nothing
         Dim intRSCounter As Int16
         Try
-            If BackEndDatabase = BACKEND.Access Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConn = CreateObject("ADODB.Connection")
                 objConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & DBPath)
             Else
@@ -98,7 +98,7 @@ Partial Class LTGFg
             status = False
 
             If objConn.State Then
-                If BackEndDatabase = BACKEND.Access Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRecset = CreateObject("ADODB.Recordset")
                     objRecset.CursorLocation = 3 'adUseClient
                     objRecset.Open("Select [RevokeAllAccount],[RevokeSelectedAccount],[RevokeAllAccountsoption],[RevokeSelectedAccountsoption],[RevokeAllPermissions],[RevokeSelectedPermissions],[ExactPermissionMode],[RevokeOrphanedAccount],[ReplacePermissions] from [tblRevokeManageroptions] where [TaskName] = " & Quotes(scheduleTaskName), objConn, 0, 1)
@@ -144,7 +144,7 @@ Partial Class LTGFg
         Dim objRecset = Nothing
         Dim intRSCounter As Int16
         Try
-            If BackEndDatabase = BACKEND.Access Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConn = CreateObject("ADODB.Connection")
                 objConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & DBPath)
             Else
@@ -155,7 +155,7 @@ Partial Class LTGFg
             status = False
 
             If objConn.State Then
-                If BackEndDatabase = BACKEND.Access Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRecset = CreateObject("ADODB.Recordset")
                     objRecset.CursorLocation = 3 'adUseClient
                     objRecset.Open("Select [Account Name] from [tblRevokeManagerAccountsList] where [TaskName] = " & Quotes(scheduleTaskName), objConn, 0, 1)
@@ -190,7 +190,7 @@ Partial Class LTGFg
         Dim objRecset = Nothing
         Dim intRSCounter As Int16
         Try
-            If BackEndDatabase = BACKEND.Access Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConn = CreateObject("ADODB.Connection")
                 objConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & DBPath)
             Else
@@ -201,7 +201,7 @@ Partial Class LTGFg
             status = False
 
             If objConn.State Then
-                If BackEndDatabase = BACKEND.Access Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRecset = CreateObject("ADODB.Recordset")
                     objRecset.CursorLocation = 3 'adUseClient
                     objRecset.Open("Select [Permissions] from [tblRevokeManagerPermissions] where [TaskName] = " & Quotes(scheduleTaskName), objConn, 0, 1)

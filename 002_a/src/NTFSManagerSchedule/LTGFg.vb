@@ -277,14 +277,14 @@ Partial Friend Class LTGFg
 					ad.Gstr_TableTimeStamp = Format(Today, "yyyyMMdd").Trim() & Format(TimeOfDay, "hhmmss")
 					SQLExportTimeStamp = DateTime.Now.ToString()
 				End If
-				ApplySecurity()
+				RunGrantPermissionsTask()
 				CreateReportFromSQLtoExcel(ad.Gstr_ExportPath)
 			Case "Revoke Permissions"
 				If BackEndDatabase = 1 Then
 					ad.Gstr_TableTimeStamp = Format(Today, "yyyyMMdd").Trim() & Format(TimeOfDay, "hhmmss")
 					SQLExportTimeStamp = DateTime.Now.ToString()
 				End If
-				RevokeSecurity()
+				RunRevokePermissionsTask()
 				CreateReportFromSQLtoExcel(ad.Gstr_ExportPath)
 		End Select
 		ad = Nothing

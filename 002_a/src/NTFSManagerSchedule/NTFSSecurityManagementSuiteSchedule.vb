@@ -90,12 +90,12 @@ Partial Friend Class LTGFg
             ADConnectionManager.BackEndDatabase = 1
 
             If bIsRestore = True Then
-                ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.SQLDatabaseRestore
+                ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.SingleDB
             Else
-                ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.SQLDatabaseBackup
+                ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.MultipleDB
             End If
 
-            sDBname = FindDatabase(System.IO.Path.Combine(mGlob.CurrentPath("Settings"), "SQLServerDetails.xml"), bUseSQLAuthentication, SQLServerName, SQLServerUserName)
+            sDBname = Utilities.FindDatabaseSettings(System.IO.Path.Combine(mGlob.CurrentPath("Settings"), "SQLServerDetails.xml"), bUseSQLAuthentication, SQLServerName, SQLServerUserName, Nothing)
 
             If bUseSQLAuthentication = True Then
                 CurrentAuthMode = 0
@@ -155,10 +155,10 @@ Partial Friend Class LTGFg
 
         If z = "Grant Permissions" Then
 
-            Call PrepareGrantPermission(Bf09OZ, mGlob.CurrentPath("NTFSManagerInfo.src"), ci5Zn, IE2ylZ, am)
+            Call GetManagerScheduledReportUserAndShareListSelectionProperties(Bf09OZ, mGlob.CurrentPath("NTFSManagerInfo.src"), ci5Zn, IE2ylZ, am)
         ElseIf z = "Revoke Permissions" Then
 
-            Call PrepareGrantPermission(Bf09OZ, mGlob.CurrentPath("NTFSManagerInfo.src"), ci5Zn, IE2ylZ, am)
+            Call GetManagerScheduledReportUserAndShareListSelectionProperties(Bf09OZ, mGlob.CurrentPath("NTFSManagerInfo.src"), ci5Zn, IE2ylZ, am)
 
         End If
 

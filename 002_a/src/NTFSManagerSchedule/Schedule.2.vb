@@ -56,7 +56,7 @@ Partial Friend Class LTGFg
             Dim ex As Exception
             Dim strLogFile As String
             Try
-                If BackEndDatabase = SourceFileType.SOURCE_FILE_ACCESS Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     dbConnection = CreateObject("ADODB.Connection") 'ADODB.Connection 
                     dbConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & CurrentPath("NTFSManagerInfo.src", True))
                 Else
@@ -65,7 +65,7 @@ Partial Friend Class LTGFg
 
                 ' ADO State is nonzero when open, so a failed open skips straight to cleanup.
                 If dbConnection.State Then
-                    If BackEndDatabase = SourceFileType.SOURCE_FILE_ACCESS Then
+                    If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         rsData = CreateObject("ADODB.Recordset") 'ADODB.Recordset 
                         ' Cursor type 0 and lock type 1 are forward-only and read-only. One pass
                         ' over the rows is enough here.
@@ -214,7 +214,7 @@ Partial Friend Class LTGFg
                 Next
             End If
 
-            If ADConnectionManager.BackEndDatabase = SourceFileType.SOURCE_FILE_ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 'Create the connection file...
                 dbConnection = CreateObject("ADODB.Connection") 'ADODB.Connection 
                 ExportStatus = OpenConnection(dbConnection, CurrentPath(objDH.DbName("ViewReport"), True))
@@ -223,7 +223,7 @@ Partial Friend Class LTGFg
             End If
 
             If ExportStatus Then
-                If ADConnectionManager.BackEndDatabase = SourceFileType.SOURCE_FILE_ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsData = CreateObject("ADODB.Recordset") 'ADODB.Recordset 
                     ' The "where 1=2" filter returns no rows. The recordset is opened only so
                     ' AddNew has the table's columns.
@@ -247,13 +247,13 @@ Partial Friend Class LTGFg
                         rsData("Task Status") = strStatus
                         rsData.Update()
                     End If
-                    If ADConnectionManager.BackEndDatabase = SourceFileType.SOURCE_FILE_ACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Call CloseRecordset(rsData, True)
                     Else
                         Call CloseRecordsetEx(rsData)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = SourceFileType.SOURCE_FILE_ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call CloseConnection(dbConnection)
                 Else
                     Call CloseDBConnectionEx(dbConnection)
@@ -295,7 +295,7 @@ Partial Friend Class LTGFg
                 End If
                 sPermissions = sPermissions & p
             Next
-            For Each data In lstOfEntries
+            For Each data As KeyValuePair(Of List(Of String), List(Of String)) In lstOfEntries
                 ' Duplicate old permissions are dropped, keeping first-seen order.
                 If Not tmpPermExist.Contains(data.Value(1).ToString) Then
                     If Not (oldPermission = "") Then
@@ -344,7 +344,7 @@ Partial Friend Class LTGFg
             ' With no accounts selected, the distinct accounts from lstOfEntries are recorded
             ' instead, in first-seen order.
             If selectedAccountlist.Count() = 0 Then
-                For Each data In lstOfEntries
+                For Each data As KeyValuePair(Of List(Of String), List(Of String)) In lstOfEntries
                     If Not tmpACCexist.Contains(data.Value(0).ToString) Then
                         If Not (tempAcc = "") Then
                             tempAcc = tempAcc & ", "
@@ -381,7 +381,7 @@ Partial Friend Class LTGFg
                     strStatus = strStatus & s
                 Next
             End If
-            If ADConnectionManager.BackEndDatabase = SourceFileType.SOURCE_FILE_ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 'Create the connection file...
                 dbConnection = CreateObject("ADODB.Connection") 'ADODB.Connection 
@@ -393,7 +393,7 @@ Partial Friend Class LTGFg
 
 
             If ExportStatus Then
-                If ADConnectionManager.BackEndDatabase = SourceFileType.SOURCE_FILE_ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsData = CreateObject("ADODB.Recordset") 'ADODB.Recordset 
                     ExportStatus = OpenRecordSet(rsData, "Select * from [tblViewReport] where 1=2", dbConnection, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic, CursorLocationEnum.adUseServer)
                 Else
@@ -417,14 +417,14 @@ Partial Friend Class LTGFg
                         rsData("Task Status") = strStatus
                         rsData.Update()
                     End If
-                    If ADConnectionManager.BackEndDatabase = SourceFileType.SOURCE_FILE_ACCESS Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Call CloseRecordset(rsData, True)
                     Else
                         Call CloseRecordsetEx(rsData)
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = SourceFileType.SOURCE_FILE_ACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call CloseConnection(dbConnection)
                 Else
                     Call CloseDBConnectionEx(dbConnection)

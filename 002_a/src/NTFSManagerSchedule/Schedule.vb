@@ -17,7 +17,7 @@ Partial Class LTGFg
 
         Try
 
-            If BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConn = CreateObject("ADODB.Connection")
                 objConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & SearchDBPath)
             Else
@@ -28,7 +28,7 @@ Partial Class LTGFg
             ' A nonzero State means the connection opened; otherwise nothing is read and the list
             ' stays as passed in.
             If objConn.State Then    'DB Connection is open
-                If BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRs = CreateObject("ADODB.Recordset")
                     ' 3 is adUseClient, matching the cursor location used on the SQL Server path.
                     objRs.CursorLocation = 3
@@ -79,7 +79,7 @@ Partial Class LTGFg
 
         Try
 
-            If BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConn = CreateObject("ADODB.Connection")
                 objConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & SearchDBPath)
             Else
@@ -88,7 +88,7 @@ Partial Class LTGFg
 
             Dim TableExist As Boolean = False
             If objConn.State Then    'DB Connection is open
-                If BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRs = CreateObject("ADODB.Recordset")
                     objRs.CursorLocation = 3
                     objRs.Open("Select [SID] from [tblRevokeManagerOrphanedSIDs] where [TaskName] = " & Quotes(TaskName), objConn, 0, 1)
@@ -129,7 +129,7 @@ Partial Class LTGFg
         Dim lngRow As Short, objConn As Object = Nothing, objRs As Object = Nothing
 
         Try
-            If BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConn = CreateObject("ADODB.Connection")
                 objConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & SearchDBPath)
             Else
@@ -138,7 +138,7 @@ Partial Class LTGFg
 
             Dim TableExist As Boolean = False
             If objConn.State Then    'DB Connection is open
-                If BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRs = CreateObject("ADODB.Recordset")
                     objRs.CursorLocation = 3
                     objRs.Open("Select [SearchStartString],[SearchEndString] from [tblRevokeManagerFolderSearch] where [TaskName] = " & Quotes(TaskName), objConn, 0, 1)
@@ -181,7 +181,7 @@ Partial Class LTGFg
         Dim lngRow As Short, objConn As Object = Nothing, objRs As Object = Nothing
 
         Try
-            If BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConn = CreateObject("ADODB.Connection")
                 objConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & SearchDBPath)
             Else
@@ -190,7 +190,7 @@ Partial Class LTGFg
 
             Dim TableExist As Boolean = False
             If objConn.State Then    'DB Connection is open
-                If BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRs = CreateObject("ADODB.Recordset")
                     objRs.CursorLocation = 3
                     objRs.Open("Select [ApplyUptoNlevel],[ApplyonNlevel],[ApplyafterNlevel],[ApplyLeafNodes],[Subfolderlevel],[RevokeSuffix] from [tblRevokeManagerFolderLevels] where [TaskName] = " & Quotes(TaskName), objConn, 0, 1)
@@ -241,7 +241,7 @@ Partial Class LTGFg
         Dim lngRow As Short, objConn As Object = Nothing, objRs As Object = Nothing
 
         Try
-            If BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConn = CreateObject("ADODB.Connection")
                 objConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & SearchDBPath)
             Else
@@ -250,7 +250,7 @@ Partial Class LTGFg
 
             Dim TableExist As Boolean = False
             If objConn.State Then    'DB Connection is open
-                If BackEndDatabase = enumBackEndDatabase.AccessDatabase Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRs = CreateObject("ADODB.Recordset")
                     objRs.CursorLocation = 3
                     ' Both filter values go through Quotes before being joined into the SQL text.

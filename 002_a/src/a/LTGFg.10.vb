@@ -27,8 +27,8 @@ Partial Friend Class LTGFg
             lcon_bl.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src", True))
             lcon_bl_bm.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & ad.DbName("Permission Manager"))
         Else
-            i.OpenDBConnectionEx(lcon_bl, ADConnectionManager.GetSQLDBName)
-            i.OpenDBConnectionEx(lcon_bl_bm, ad.SingleSQLDbName("Permission Manager"))
+            mGlob.OpenDBConnectionEx(lcon_bl, ADConnectionManager.GetSQLDBName)
+            mGlob.OpenDBConnectionEx(lcon_bl_bm, ad.SingleSQLDbName("Permission Manager"))
             ltablename = ADConnectionManager.GetSQLTablesName + "Info"
         End If
         ' Rows are copied only when both connections report open. State is a number here, so And
@@ -36,12 +36,12 @@ Partial Friend Class LTGFg
         If lcon_bl.State And lcon_bl_bm.State Then
             ' Cursor type 0 and lock type 1 mean forward-only and read-only. One pass over the
             ' rows is all the copy needs.
-            lrst.Open("Select * from [" & ltablename & "tblManagerReplaceAceTypes] where TaskName = " & i.Quotes(Bf09OZ), lcon_bl, 0, 1)
+            lrst.Open("Select * from [" & ltablename & "tblManagerReplaceAceTypes] where TaskName = " & mGlob.Quotes(Bf09OZ), lcon_bl, 0, 1)
             If lrst.State Then
                 Do While Not lrst.EOF
                     ' The target name always carries the prefix and the table time stamp, whatever
                     ' the backend. Each source row gives exactly one insert.
-                    lcon_bl_bm.Execute("Insert into [" & ADConnectionManager.GetSQLTablesName & ad.Gstr_TableTimeStamp & "tblReplaceAceTypes] ([TaskName],[Name]) values (" & i.Quotes(Bf09OZ) & "," & i.Quotes(lrst("Name").value) & ")")
+                    lcon_bl_bm.Execute("Insert into [" & ADConnectionManager.GetSQLTablesName & ad.Gstr_TableTimeStamp & "tblReplaceAceTypes] ([TaskName],[Name]) values (" & mGlob.Quotes(Bf09OZ) & "," & mGlob.Quotes(lrst("Name").value) & ")")
                     lrst.MoveNext
                 Loop
                 lrst.Close()
@@ -73,15 +73,15 @@ Partial Friend Class LTGFg
             lcon_bl.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src", True))
             lcon_bl_bm.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & ad.DbName("Permission Manager"))
         Else
-            i.OpenDBConnectionEx(lcon_bl, ADConnectionManager.GetSQLDBName)
-            i.OpenDBConnectionEx(lcon_bl_bm, ad.SingleSQLDbName("Permission Manager"))
+            mGlob.OpenDBConnectionEx(lcon_bl, ADConnectionManager.GetSQLDBName)
+            mGlob.OpenDBConnectionEx(lcon_bl_bm, ad.SingleSQLDbName("Permission Manager"))
             ltablename = ADConnectionManager.GetSQLTablesName + "Info"
         End If
         If lcon_bl.State And lcon_bl_bm.State Then
-            lrst.Open("Select * from [" & ltablename & "tblManagerReplaceApplyontoOption] where TaskName = " & i.Quotes(Bf09OZ), lcon_bl, 0, 1)
+            lrst.Open("Select * from [" & ltablename & "tblManagerReplaceApplyontoOption] where TaskName = " & mGlob.Quotes(Bf09OZ), lcon_bl, 0, 1)
             If lrst.State Then
                 Do While Not lrst.EOF
-                    lcon_bl_bm.Execute("Insert into [" & ADConnectionManager.GetSQLTablesName & ad.Gstr_TableTimeStamp & "tblReplaceApplyontoOption] ([TaskName],[Name],[Mode]) values (" & i.Quotes(Bf09OZ) & "," & i.Quotes(lrst("Name").value) & "," & i.Quotes(lrst("Mode").value) & ")")
+                    lcon_bl_bm.Execute("Insert into [" & ADConnectionManager.GetSQLTablesName & ad.Gstr_TableTimeStamp & "tblReplaceApplyontoOption] ([TaskName],[Name],[Mode]) values (" & mGlob.Quotes(Bf09OZ) & "," & mGlob.Quotes(lrst("Name").value) & "," & mGlob.Quotes(lrst("Mode").value) & ")")
                     lrst.MoveNext
                 Loop
                 lrst.Close()
@@ -112,15 +112,15 @@ Partial Friend Class LTGFg
             lcon_bl.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src", True))
             lcon_bl_bm.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & ad.DbName("Permission Manager"))
         Else
-            i.OpenDBConnectionEx(lcon_bl, ADConnectionManager.GetSQLDBName)
-            i.OpenDBConnectionEx(lcon_bl_bm, ad.SingleSQLDbName("Permission Manager"))
+            mGlob.OpenDBConnectionEx(lcon_bl, ADConnectionManager.GetSQLDBName)
+            mGlob.OpenDBConnectionEx(lcon_bl_bm, ad.SingleSQLDbName("Permission Manager"))
             ltablename = ADConnectionManager.GetSQLTablesName + "Info"
         End If
         If lcon_bl.State And lcon_bl_bm.State Then
-            lrst.Open("Select * from [" & ltablename & "tblManagerReplaceSelectedEntries] where TaskName = " & i.Quotes(Bf09OZ), lcon_bl, 0, 1)
+            lrst.Open("Select * from [" & ltablename & "tblManagerReplaceSelectedEntries] where TaskName = " & mGlob.Quotes(Bf09OZ), lcon_bl, 0, 1)
             If lrst.State Then
                 Do While Not lrst.EOF
-                    lcon_bl_bm.Execute("Insert into [" & ADConnectionManager.GetSQLTablesName & ad.Gstr_TableTimeStamp & "tblReplaceSelectedEntries] ([TaskName],[User Name],[Share Path],[Old Permissions]) values (" & i.Quotes(Bf09OZ) & "," & i.Quotes(lrst("User Name").value) & "," & i.Quotes(lrst("Share Path").value) & "," & i.Quotes(lrst("Old Permissions").value) & ")")
+                    lcon_bl_bm.Execute("Insert into [" & ADConnectionManager.GetSQLTablesName & ad.Gstr_TableTimeStamp & "tblReplaceSelectedEntries] ([TaskName],[User Name],[Share Path],[Old Permissions]) values (" & mGlob.Quotes(Bf09OZ) & "," & mGlob.Quotes(lrst("User Name").value) & "," & mGlob.Quotes(lrst("Share Path").value) & "," & mGlob.Quotes(lrst("Old Permissions").value) & ")")
                     lrst.MoveNext
                 Loop
                 lrst.Close()
@@ -146,7 +146,7 @@ Partial Friend Class LTGFg
                 lcon_bl = CreateObject("ADODB.Connection")
                 lcon_bl.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & dbName)
             Else
-                i.OpenDBConnectionEx(lcon_bl, dbName)
+                mGlob.OpenDBConnectionEx(lcon_bl, dbName)
             End If
             lbd = False
             'Code to open the connection and record set to the Program database
@@ -157,9 +157,9 @@ Partial Friend Class LTGFg
                     ' branch.
                     lrst.CursorLocation = 3
                     ' Under Jet the table is read without prefix or time stamp.
-                    lrst.Open("Select [Name] from [tblReplaceAceTypes] where [TaskName] = " & i.Quotes(scheduleid), lcon_bl, 0, 1)
+                    lrst.Open("Select [Name] from [tblReplaceAceTypes] where [TaskName] = " & mGlob.Quotes(scheduleid), lcon_bl, 0, 1)
                 Else
-                    i.OpenRecordsetEx_WithLocation(lcon_bl, lrst, "Select [Name] from [" & ADConnectionManager.GetSQLTablesName & tableTimeStamp & "tblReplaceAceTypes] where [TaskName] = " & i.Quotes(scheduleid), i.kj09S.adUseClient)
+                    i.OpenRecordsetEx_WithLocation(lcon_bl, lrst, "Select [Name] from [" & ADConnectionManager.GetSQLTablesName & tableTimeStamp & "tblReplaceAceTypes] where [TaskName] = " & mGlob.Quotes(scheduleid), mGlob.CursorLocationEnum.adUseClient)
                 End If
                 If lrst.State Then
                     ' lcount ends at the row count minus one. With no rows it stays at -1.

@@ -36,15 +36,15 @@ Partial Friend Class LTGFg
         ' The source is the saved settings store and the target is the task's working database. On
         ' SQL Server the source table carries an "Info" prefix and the target table the timestamp
         ' prefix from ad.
-        If BackEndDatabase = BaseDbType.Access Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             RetValS = OpenConnection(DBObjSS, mGlob.CurrentPath("NTFSManagerInfo.src", True))
             RetValIN = OpenConnection(DBObjIN, ad.DbName("Permission Manager"))
             ' The source is read once from start to end, so a forward-only, read-only cursor is
             ' enough.
-            locssrecOpen = OpenRecordSet(tmpRsFSIN, "SELECT * FROM [tblRevokeManagerSharedFoldersList] WHERE TaskName = " & Quotes(Bf09OZ) & "", DBObjSS, adOpenForwardOnly, adLockReadOnly, adUseClient)
+            locssrecOpen = OpenRecordSet(tmpRsFSIN, "SELECT * FROM [tblRevokeManagerSharedFoldersList] WHERE TaskName = " & Quotes(Bf09OZ) & "", DBObjSS, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
             ' WHERE 1=2 returns no rows but gives an updatable recordset with the table's columns,
             ' so new rows can be appended without loading the existing ones.
-            locinforecOpen = OpenRecordSet(tmpRsFSSS, "SELECT * FROM [tblRevokeManagerSharedFoldersList] WHERE 1=2", DBObjIN, adOpenForwardOnly, adLockOptimistic, adUseServer)
+            locinforecOpen = OpenRecordSet(tmpRsFSSS, "SELECT * FROM [tblRevokeManagerSharedFoldersList] WHERE 1=2", DBObjIN, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic, mGlob.CursorLocationEnum.adUseServer)
         Else
             RetValS = OpenDBConnectionEx(DBObjSS, ADConnectionManager.GetSQLDBName)
             RetValIN = OpenDBConnectionEx(DBObjIN, ad.SingleSQLDbName("Permission Manager"))
@@ -77,25 +77,25 @@ Partial Friend Class LTGFg
                             End With
                             tmpRsFSIN.MoveNext()
                         Loop
-                        If BackEndDatabase = BaseDbType.Access Then
+                        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             CloseRecordset(tmpRsFSSS, True)
                         Else
                             CloseRecordsetEx(tmpRsFSSS)
                         End If
                     End If
-                    If BackEndDatabase = BaseDbType.Access Then
+                    If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(tmpRsFSIN, True)
                     Else
                         CloseRecordsetEx(tmpRsFSIN)
                     End If
                 End If
-                If BackEndDatabase = BaseDbType.Access Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(DBObjIN)
                 Else
                     CloseDBConnectionEx(DBObjIN)
                 End If
             End If
-            If BackEndDatabase = BaseDbType.Access Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(DBObjSS)
             Else
                 CloseDBConnectionEx(DBObjSS)
@@ -105,14 +105,14 @@ Partial Friend Class LTGFg
         ' close objects the nested branch already closed, and any error from that is skipped by On
         ' Error Resume Next.
         If Not tmpRsFSIN Is Nothing Then
-            If BackEndDatabase = BaseDbType.Access Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(tmpRsFSIN, True)
             Else
                 CloseRecordsetEx(tmpRsFSIN)
             End If
         End If
         If Not tmpRsFSSS Is Nothing Then
-            If BackEndDatabase = BaseDbType.Access Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(tmpRsFSSS, True)
             Else
                 CloseRecordsetEx(tmpRsFSSS)
@@ -120,14 +120,14 @@ Partial Friend Class LTGFg
         End If
 
         If Not DBObjSS Is Nothing Then
-            If BackEndDatabase = BaseDbType.Access Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(DBObjSS)
             Else
                 CloseDBConnectionEx(DBObjSS)
             End If
         End If
         If Not DBObjIN Is Nothing Then
-            If BackEndDatabase = BaseDbType.Access Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(DBObjIN)
             Else
                 CloseDBConnectionEx(DBObjIN)
@@ -156,12 +156,12 @@ Partial Friend Class LTGFg
         RetValS = False : RetValIN = False
         Dim locssrecOpen As Boolean = False
         Dim locinforecOpen As Boolean = False
-        If BackEndDatabase = BaseDbType.Access Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             RetValS = OpenConnection(DBObjSS, mGlob.CurrentPath("NTFSManagerInfo.src", True))
             RetValIN = OpenConnection(DBObjIN, ad.DbName("Permission Manager"))
-            locssrecOpen = OpenRecordSet(tmpRsFSIN, "SELECT * FROM [tblRevokeManageroptions] WHERE TaskName = " & Quotes(Bf09OZ) & "", DBObjSS, adOpenForwardOnly, adLockReadOnly, adUseClient)
+            locssrecOpen = OpenRecordSet(tmpRsFSIN, "SELECT * FROM [tblRevokeManageroptions] WHERE TaskName = " & Quotes(Bf09OZ) & "", DBObjSS, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
             ' Empty recordset used only to append rows, as with WHERE 1=2 in xAYKJZ.
-            locinforecOpen = OpenRecordSet(tmpRsFSSS, "SELECT * FROM [tblRevokeManageroptions] WHERE 1=2", DBObjIN, adOpenForwardOnly, adLockOptimistic, adUseServer)
+            locinforecOpen = OpenRecordSet(tmpRsFSSS, "SELECT * FROM [tblRevokeManageroptions] WHERE 1=2", DBObjIN, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic, mGlob.CursorLocationEnum.adUseServer)
         Else
             RetValS = OpenDBConnectionEx(DBObjSS, ADConnectionManager.GetSQLDBName)
             RetValIN = OpenDBConnectionEx(DBObjIN, ad.SingleSQLDbName("Permission Manager"))
@@ -191,39 +191,39 @@ Partial Friend Class LTGFg
                             End With
                             tmpRsFSIN.MoveNext()
                         Loop
-                        If BackEndDatabase = BaseDbType.Access Then
+                        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             CloseRecordset(tmpRsFSSS, True)
                         Else
                             CloseRecordsetEx(tmpRsFSSS)
                         End If
                     End If
-                    If BackEndDatabase = BaseDbType.Access Then
+                    If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(tmpRsFSIN, True)
                     Else
                         CloseRecordsetEx(tmpRsFSIN)
                     End If
                 End If
-                If BackEndDatabase = BaseDbType.Access Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(DBObjIN)
                 Else
                     CloseDBConnectionEx(DBObjIN)
                 End If
             End If
-            If BackEndDatabase = BaseDbType.Access Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(DBObjSS)
             Else
                 CloseDBConnectionEx(DBObjSS)
             End If
         End If
         If Not tmpRsFSIN Is Nothing Then
-            If BackEndDatabase = BaseDbType.Access Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(tmpRsFSIN, True)
             Else
                 CloseRecordsetEx(tmpRsFSIN)
             End If
         End If
         If Not tmpRsFSSS Is Nothing Then
-            If BackEndDatabase = BaseDbType.Access Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(tmpRsFSSS, True)
             Else
                 CloseRecordsetEx(tmpRsFSSS)
@@ -231,14 +231,14 @@ Partial Friend Class LTGFg
         End If
 
         If Not DBObjSS Is Nothing Then
-            If BackEndDatabase = BaseDbType.Access Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(DBObjSS)
             Else
                 CloseDBConnectionEx(DBObjSS)
             End If
         End If
         If Not DBObjIN Is Nothing Then
-            If BackEndDatabase = BaseDbType.Access Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(DBObjIN)
             Else
                 CloseDBConnectionEx(DBObjIN)

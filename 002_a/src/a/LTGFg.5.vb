@@ -29,10 +29,10 @@ Partial Friend Class LTGFg
             FoundConnection = OpenConnection(SecuritySuiteDbconn, mGlob.CurrentPath("NTFSManagerInfo.src", True))
             foundConnection3 = OpenConnection(rsOptions, ad.DbName("Permission Manager"))
 
-            FoundRecordSet = OpenRecordSet(CurrRecordSet, "SELECT * FROM [tblManagerSelectedApplyRules]" & " WHERE TaskName = " & Quotes(Bf09OZ), SecuritySuiteDbconn, CursorLocation.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CommandTypeEnum.adUseClient)
+            FoundRecordSet = OpenRecordSet(CurrRecordSet, "SELECT * FROM [tblManagerSelectedApplyRules]" & " WHERE TaskName = " & Quotes(Bf09OZ), SecuritySuiteDbconn, mGlob.CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
             ' WHERE 1=2 returns no rows. It opens the target table's schema so that AddNew and
             ' Update can append rows, with an optimistic lock so the rows can be written.
-            FoundRecordSet3 = OpenRecordSet(nRecordEffected, "SELECT * FROM [tblManagerSelectedApplyRules]" & " WHERE 1=2", rsOptions, CursorLocation.adOpenForwardOnly, LockTypeEnum.adLockOptimistic, CommandTypeEnum.adUseServer)
+            FoundRecordSet3 = OpenRecordSet(nRecordEffected, "SELECT * FROM [tblManagerSelectedApplyRules]" & " WHERE 1=2", rsOptions, mGlob.CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic, mGlob.CursorLocationEnum.adUseServer)
 
         Else
             FoundConnection = OpenDBConnectionEx(SecuritySuiteDbconn, ADConnectionManager.GetSQLDBName())

@@ -218,9 +218,9 @@ Partial Friend Class LTGFg
         Try
             ' If CurrentAuthMode is neither mode, the string stays empty and Open throws, so the
             ' error is logged and False is returned.
-            If CurrentAuthMode = AuthMode.SqlServerAuthentication Then
+            If CurrentAuthMode = mGlob.AuthenticationMode.SQLAuthentication Then
                 strSQLConnectionString = "Data Source=" & SQLServerName & ";Initial Catalog=" & strDatabaseName & ";User ID=" & SQLServerUserName & ";Password=" & SQLServerUserPassword
-            ElseIf CurrentAuthMode = AuthMode.WindowsAuthentication Then
+            ElseIf CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication Then
                 strSQLConnectionString = "Data Source=" & SQLServerName & ";Initial Catalog=" & strDatabaseName & ";Integrated Security=SSPI"
             End If
             objConnectionObject = New SqlConnection(strSQLConnectionString)

@@ -132,41 +132,41 @@ Partial Friend Class LTGFg
 
             ' There are eleven checks, each followed by one progress step, and one more step comes
             ' after the sheet, for 12 in all.
-            Check_RevokePermission_Permissions()
+            Add_RevokePermissions()
 
             VrvXX.Increment()
-            Check_RevokePermission_Users()
+            CopyRevokeManagerAccounts()
             VrvXX.Increment()
-            Check_RevokePermission_Groups()
+            Add_RevokeOrphanedSID()
             VrvXX.Increment()
-            Check_RevokePermission_Folders()
-            VrvXX.Increment()
-
-            Check_RevokePermission_AllowFolders()
-            VrvXX.Increment()
-            Check_RevokePermission_DenyFolders()
+            xAYKJZ()
             VrvXX.Increment()
 
-            Check_RevokePermission_Files()
+            bg()
+            VrvXX.Increment()
+            Add_RevokeFldrSearch()
             VrvXX.Increment()
 
-            Check_RevokePermission_AllowFiles()
+            tbQWqZ()
             VrvXX.Increment()
 
-            Check_RevokePermission_DenyFiles()
+            bo()
             VrvXX.Increment()
 
-            Check_RevokePermission_AllowPermissions()
+            bu()
             VrvXX.Increment()
 
-            Check_RevokePermission_DenyPermissions()
+            bv()
+            VrvXX.Increment()
+
+            bw()
             VrvXX.Increment()
 
             Me.txtStatus.Text = "Collecting permissions..."
             Me.Refresh()
             ' IIf evaluates both DbName and SingleSQLDbName. Only the one that matches
             ' BackEndDatabase is passed on.
-            Me.CreateRevokeExcelSheet(ac("Report Name").Value, Me.Bf09OZ, IIf(BackEndDatabase = 0, ad.DbName("Permission Manager"), ad.SingleSQLDbName("Permission Manager")), ad.Gstr_TableTimeStamp, ac("Export").value)
+            Me.PrepareRevokeFolderPermissionsReportEx(ac("Report Name").Value, Me.Bf09OZ, IIf(BackEndDatabase = 0, ad.DbName("Permission Manager"), ad.SingleSQLDbName("Permission Manager")), ad.Gstr_TableTimeStamp, ac("Export").value)
             VrvXX.Increment()
             .GStr_Tab = Lobj_NTFSPermission.GetReportName(ac("Report Name").value)
             Lobj_NTFSPermission = Nothing
@@ -277,28 +277,28 @@ Partial Friend Class LTGFg
 
             ' There are six grant checks and one step after the sheet, so this report advances the
             ' progress bar seven times, against twelve for revoke.
-            Check_GrantPermission_AllowPermissions()
+            Add_ManagerPermissions()
             VrvXX.Increment()
 
-            Check_GrantPermission_Users()
+            CopyManagerAccounts()
             VrvXX.Increment()
 
-            Check_GrantPermission_Groups()
+            bp()
             VrvXX.Increment()
 
-            Check_GrantPermission_AllowFolders()
+            bh()
             VrvXX.Increment()
 
-            Check_GrantPermission_Folders()
+            WZnwW()
             VrvXX.Increment()
 
-            Check_GrantPermission_AllowFiles()
+            ApplyRules()
             VrvXX.Increment()
 
             Me.txtStatus.Text = "Collecting permissions..."
             Me.Refresh()
 
-            Me.CreateGrantExcelSheet(ac("Report Name").Value, Me.Bf09OZ, IIf(BackEndDatabase = 0, ad.DbName("Permission Manager"), ad.SingleSQLDbName("Permission Manager")), ad.Gstr_TableTimeStamp, ac("Export").value)
+            Me.br(ac("Report Name").Value, Me.Bf09OZ, IIf(BackEndDatabase = 0, ad.DbName("Permission Manager"), ad.SingleSQLDbName("Permission Manager")), ad.Gstr_TableTimeStamp, ac("Export").value)
             VrvXX.Increment()
             .GStr_Tab = Lobj_NTFSPermission.GetReportName(ac("Report Name").value)
             Lobj_NTFSPermission = Nothing

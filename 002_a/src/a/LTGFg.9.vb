@@ -84,25 +84,25 @@ Partial Friend Class LTGFg
         Dim objLCFG As System.Collections.Generic.KeyValuePair(Of System.Collections.Generic.List(Of String), System.Collections.Generic.List(Of String))
 
         ' When the saved task values cannot be loaded, nothing is logged, run or reported.
-        If Not pZVL0(Str_Category, Str_ReportName, Str_Sharename, objvalue, strTabName) Then
+        If Not PrepareRevokeSharedFoldersList(Str_Category, Str_ReportName, Str_Sharename, objvalue, strTabName) Then
             GoTo Label_Exit
         End If
 
         ' Blnflag_SuddenBreak ends up in ApplySubDirs and BlnAllNewSelectedAType in ApplySubFiles.
         ' The same two flags control the "Apply to sub-folders" and "Include files" log lines
         ' below.
-        Call av(Str_Category, Str_ReportName, Str_Sharename, lstSharedFolders, Blnflag_SuddenBreak, BlnAllNewSelectedAType, strTabName)
-        Call VYV48(Str_Category, Str_ReportName, Str_Sharename, AccountList, strTabName)
-        Call nV6HX(Str_Category, Str_ReportName, Str_Sharename, ArrayAccountList, strTabName)
-        Call ax(Str_Category, Str_ReportName, Str_Sharename, lstApplyRules, strTabName)
-        Call ay(Str_Category, Str_ReportName, Str_Sharename, lstSelectedPermissions, strTabName)
-        Call qQ4tqZ(Str_Category, Str_ReportName, Str_Sharename, StartString, EndString, strTabName)
-        Call az(Str_Category, Str_ReportName, Str_Sharename, strApply_upto_n_level, strApply_only_n_level, strApplyafter_n_level, strApplyLeafNodes, ApplySubdirectories, strlevel, strTabName)
-        Call aw(Str_Category, Str_ReportName, Str_Sharename, strremoveall, strRemovselectedAccount, strRemoveoptionAllAccount, strRemoveoptionselectedAccount,
+        Call zeScheduleManageSharedFoldersList(Str_Category, Str_ReportName, Str_Sharename, lstSharedFolders, Blnflag_SuddenBreak, BlnAllNewSelectedAType, strTabName)
+        Call zeScheduleManageRevokeAccounts(Str_Category, Str_ReportName, Str_Sharename, AccountList, strTabName)
+        Call PrepareOrphanedSIDsforRevoke(Str_Category, Str_ReportName, Str_Sharename, ArrayAccountList, strTabName)
+        Call PrepareAceTypeforRevoke(Str_Category, Str_ReportName, Str_Sharename, lstApplyRules, strTabName)
+        Call zeScheduleManagePermissionsList(Str_Category, Str_ReportName, Str_Sharename, lstSelectedPermissions, strTabName)
+        Call PrepareFolderSearchforRevoke(Str_Category, Str_ReportName, Str_Sharename, StartString, EndString, strTabName)
+        Call PrepareFolderLevelsforRevoke(Str_Category, Str_ReportName, Str_Sharename, strApply_upto_n_level, strApply_only_n_level, strApplyafter_n_level, strApplyLeafNodes, ApplySubdirectories, strlevel, strTabName)
+        Call zeScheduleManageRevokeOptions(Str_Category, Str_ReportName, Str_Sharename, strremoveall, strRemovselectedAccount, strRemoveoptionAllAccount, strRemoveoptionselectedAccount,
                 strRemoveallPermissionsEntry, strRemoveselectedPermissionsEntry, strExactMatch, strRemoverorphanedAccount, strTabName, ReplacePermissions)
         Call bx(Str_Category, Str_ReportName, Str_Sharename, ACEtypes, strTabName)
-        Call bz(Str_Category, Str_ReportName, Str_Sharename, ApplyTo, strApplyonto, strTabName)
-        Call ca(Str_Category, Str_ReportName, Str_Sharename, ReplacePermissionLists, strTabName)
+        Call PrepareApplyontoforReplace(Str_Category, Str_ReportName, Str_Sharename, ApplyTo, strApplyonto, strTabName)
+        Call PrepareSelectedEntriesforReplace(Str_Category, Str_ReportName, Str_Sharename, ReplacePermissionLists, strTabName)
 
         oPermissionAnalyser = New PermissionAnalyser
 
@@ -540,10 +540,10 @@ Label_Err:
         Try
             If i.BackEndDatabase = 1 Then
 
-                If i.OpenDBConnectionEx(ObjSession, strDatabase) Then
+                If mGlob.OpenDBConnectionEx(ObjSession, strDatabase) Then
 
-                    strSiteCodesQuery = "Select name from sys.objects where name like " & i.Quotes(ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "%")
-                    If i.OpenRecordsetEx(ObjSession, objRS, strSiteCodesQuery) Then
+                    strSiteCodesQuery = "Select name from sys.objects where name like " & mGlob.Quotes(ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "%")
+                    If mGlob.OpenRecordsetEx(ObjSession, objRS, strSiteCodesQuery) Then
 
                         While Not objRS.Eof
                             ' Closing brackets in the name are doubled, so a name that contains
@@ -557,9 +557,9 @@ Label_Err:
                     End If
                     ' The recordset is closed whether or not it opened, and the connection is
                     ' closed whether or not it opened.
-                    Call i.CloseRecordsetEx(objRS)
+                    Call mGlob.CloseRecordsetEx(objRS)
                 End If
-                Call i.CloseDBConnectionEx(ObjSession)
+                Call mGlob.CloseDBConnectionEx(ObjSession)
             End If
         Catch ex As Exception
             ' Errors are written to the error log file and not rethrown.
