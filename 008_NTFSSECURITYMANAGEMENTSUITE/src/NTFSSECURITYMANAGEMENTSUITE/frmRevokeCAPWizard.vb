@@ -191,7 +191,7 @@ Partial Public Class frmRevokeCAP
                 mobjProcessingDialog = New ProgressDialogController
                 mobjProcessingDialog.DialogCaption = "Importing..."
                 mobjProcessingDialog.DataCollectorObject = Me
-                mobjProcessingDialog.ProgressDialog = My.Forms.frmProgressDialog
+                mobjProcessingDialog.ProgressDialog = My.Forms.ProgressDialog
                 ' The import runs while this modal progress dialog is open. The Add button is
                 ' updated only after the dialog closes.
                 mobjProcessingDialog.ShowDialog()
@@ -231,7 +231,7 @@ ErrImport:
             Dim blnIncludeSubFolder As Boolean
 
             ' The edition is checked on every call, so the limit follows the current gFennodexEvalType.
-            If gFennodexEvalType = FENNODEXEvalType.Eval Then
+            If gFennodexEvalType = FENNODEXEvalType.Evaluation Then
                 _isEvaluationVersion = True
             Else
                 _isEvaluationVersion = False

@@ -46,7 +46,7 @@ Partial Friend Class EnterpriseSelectionForm
                     ' 128 is ADODB's adExecuteNoRecords, so the delete returns no recordset.
                     ' Clearing this report's rows for the object type first turns the save into a
                     ' replace: saving twice leaves one row per host, not two.
-                    cnHostsList.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableListPrefix & "tblHostsListForObjectEnum] where [Report Name] = " & ReportHelpers.Quotes(strReportName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strObjectType), , 128S)
+                    cnHostsList.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableListPrefix & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectType), , 128S)
                     If ADConnectionManager.BackEndDatabase = 0 Then
                         rsHostsList = CreateObject("ADODB.Recordset")
                         ' The 1=2 filter opens an empty recordset that carries only the table's
@@ -94,7 +94,7 @@ Partial Friend Class EnterpriseSelectionForm
             Dim stSaveQuery As String = Nothing
             ' strReportName holds the last source node's name here, or stays empty when the source
             ' tree has no nodes. The connection is already closed before this call.
-            ReportHelpers.SaveReportHostInputOption(strReportName, stSaveQuery, True, AppConstants.HostInputSource.HostInputOptionFromNetwork, Nothing, 0)
+            ReportHelpers.SaveReportHostInputOption(strReportName, stSaveQuery, True, NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork, Nothing, 0)
         End If
     End Sub
 
@@ -126,7 +126,7 @@ Partial Friend Class EnterpriseSelectionForm
                 For iCount = 0 To CShort(.Nodes.Count - 1)
                     strReportName = .Nodes(iCount).Name
 
-                    cnHostsList.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableListPrefix & "tblHostsListForObjectEnum] where [Report Name] = " & ReportHelpers.Quotes(strReportName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strObjectType), , 128S)
+                    cnHostsList.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableListPrefix & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectType), , 128S)
 
                     If ADConnectionManager.BackEndDatabase = 0 Then
                         rsHostsList = CreateObject("ADODB.Recordset")
@@ -261,12 +261,12 @@ L1:
             strReportName = strObjName
             If gobjReportInfo.IsSearchReport = False Then
 
-                cnHostsList.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableListPrefix & "tblHostsListForObjectEnum] where [Report Name] = " & ReportHelpers.Quotes(strReportName) & " and [Enum Object Type] = " & ReportHelpers.Quotes(strObjectType), , 128S)
+                cnHostsList.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableListPrefix & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectType), , 128S)
             Else
                 ' Search rows are matched on the task name instead of the report name, so rows of
                 ' other tasks that share this report name are kept.
-                cnHostsList.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableListPrefix & "tblHostsListForObjectEnum] where [TaskName] = " & ReportHelpers.Quotes(gobjReportInfo.TempReportName) _
-                                               & " and [Enum Object Type] = " & ReportHelpers.Quotes(strObjectType), , 128S)
+                cnHostsList.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableListPrefix & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(gobjReportInfo.TempReportName) _
+                                               & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectType), , 128S)
             End If
 
             If ADConnectionManager.BackEndDatabase = 0 Then
@@ -313,7 +313,7 @@ L1:
 
             ' The search flag and task name are passed on so the input option is stored under the
             ' same key as the host rows.
-            ReportHelpers.SavePermissionReportHostInputOption(strReportName, AppConstants.HostInputSource.HostInputOptionFromNetwork, Nothing, 0, 0, gobjReportInfo.IsSearchReport, gobjReportInfo.TempReportName)
+            ReportHelpers.SavePermissionReportHostInputOption(strReportName, NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork, Nothing, 0, 0, gobjReportInfo.IsSearchReport, gobjReportInfo.TempReportName)
         End If
     End Sub
 End Class

@@ -8,7 +8,7 @@ Imports Microsoft.Win32
 Imports NTFSSecurityManagementSuite
 
 Namespace NtfsSecurityReports
-Partial Friend Class MdiMainForm
+Partial Friend Class MainForm
     Inherits Form
 
     ''' <summary>
@@ -104,7 +104,7 @@ Partial Friend Class MdiMainForm
 
     End Sub
 
-    Private Sub RunPermissionPowerSearch()
+    Private Sub RunPermissionPowerSearch(ByVal ACEType As String)
         Dim ri As BuiltinReportSelectionInfo = Nothing
         Dim cmnsi As NTFSSecurityManagementSuiteCommon.AuditInfoSelection = Nothing
 
@@ -121,7 +121,7 @@ Partial Friend Class MdiMainForm
             ' This shared flag is set before the wizard and is not reset here, even on cancel.
             ReportHelpers.IsSearchReport = True
 
-            pswizard = New frmPowerSearchWizard("ACL")
+            pswizard = New frmPowerSearchWizard(ACEType)
             ' Same cancel-by-default rule as the vulnerabilities wizard.
             ri.IsDialogCancelled = True
             pswizard.BRSelectionInfoObject = ri

@@ -85,7 +85,7 @@ Partial Friend Class ReportWizardForm
             ' This is True whenever CurrentStepIndex is zero or more.
             gTaskSettings.HasCustomData = (CurrentStepIndex >= 0)
             _taskDetails.m_strTaskParameters = Trim(TxtTaskName.Text)
-            Global.Shell.AppHost.Forms.MainForm.msg.Text = "Saving task details..."
+            Global.My.Forms.MainForm.msg.Text = "Saving task details..."
 
             ' TaskError is the inverse of the save result. The confirmation message is shown only
             ' when the save succeeded.
@@ -113,7 +113,7 @@ Partial Friend Class ReportWizardForm
             gTaskSettings.HasReportRequiringSharesListSelection = False
             gTaskSettings.HasReportRequiringUsersListSelection = False
             ReportHelpers.MoveDataForTaskEx("Source", gTaskSettings)
-            Global.Shell.AppHost.Forms.MainForm.msg.Text = ""
+            Global.My.Forms.MainForm.msg.Text = ""
 
             If bFlg = True Then
                 strDBConnString = String.Empty
@@ -137,7 +137,7 @@ Partial Friend Class ReportWizardForm
                     MsgBox("Task created successfully.", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
                 Else
                     mGlob.CheckandCreateTaskSettings(mGlob.CurrentPath("Schedules.XML", True), Trim(TxtTaskName.Text), strDBConnString, IsSharepointDatabase)
-                    MsgBox(ReportHelpers.Quotes(Trim(TxtTaskName.Text)) & " has been updated.", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
+                    MsgBox(NTFSSecurityManagementSuiteCommon.mGlob.Quotes(Trim(TxtTaskName.Text)) & " has been updated.", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
                 End If
             End If
             ReportHelpers.LockWindowUpdate(0)

@@ -84,10 +84,10 @@ Public Class Audit
         Dim strDBPath As String
         Try
             objEventLogListen = New NTFSChangeAuditorDataCom.EventLogs()
-            If ADConnectionManager.BackEndDatabase = DB_ENGINE.MSAccessDB Then
+            If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then
                 strDBPath = CurrentPath("", True) & "ChangeAuditor.dat"
                 CheckForServiceMDBTables(strDBPath)
-            ElseIf ADConnectionManager.BackEndDatabase = DB_ENGINE.SQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                 CheckForServiceTables()
             End If
             objEventLogListen.StartListeningForEvents()
@@ -110,6 +110,18 @@ Public Class Audit
         End Try
         StopListeningEvents = False
     End Function
+    ''' <summary>
+    ''' Makes sure the listener tables exist in the current back end, as listening does before it
+    ''' starts (006 runs this before collecting on demand).
+    ''' </summary>
+    Public Sub CheckDataServiceTables()
+        If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then
+            CheckForServiceMDBTables(CurrentPath("", True) & "ChangeAuditor.dat")
+        ElseIf ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
+            CheckForServiceTables()
+        End If
+    End Sub
+
     Private Sub CheckForServiceTables()
         Dim strComputerNameForAlerts As String
         Dim strComputerNameForTable As String
@@ -393,7 +405,7 @@ Public Class Audit
     ''' Returns "Service not found" when the service is absent and Nothing on an exception. States
     ''' other than the three named ones return the enum name, such as StartPending.
     ''' </summary>
-    Public Function ServiceStatus() As String
+    Public Function ServiceStatus() As String Implements IWindowsServiceManager.ServiceStatus
         Dim objService As NTFSChangeAuditorUtility.WindowsService = Nothing
         Try
             objService = New NTFSChangeAuditorUtility.WindowsService("NTFS Listener Service")
@@ -418,7 +430,7 @@ Public Class Audit
         End Try
     End Function
 
-    Public ReadOnly Property Description() As String
+    Public ReadOnly Property Description() As String Implements IWindowsServiceManager.Description
         Get
             Dim objService As NTFSChangeAuditorUtility.WindowsService = Nothing
             objService = New NTFSChangeAuditorUtility.WindowsService("NTFS Listener Service")
@@ -443,16 +455,16 @@ Public Class Audit
     End Function
 
     ''' <summary>
-    ''' Runs the elevated helper with arguments built by ConsoleMessageInterpreter and reports
+    ''' Runs the elevated helper with arguments built by WindowServiceMessageInterpreter and reports
     ''' success only when it exits with code 0. Any exception is logged and the result is False. The
     ''' process object is disposed on every path.
     ''' </summary>
     Private Shared Function StartConsoleAppForElevatedRights(ByVal Area As ConsoleMessageInterpreterSupportedAreas, ByVal Argument As String, ByVal Method As ConsoleMessageInterpreterSupportedMethods, ByVal ParamArray Parameters() As Object) As Boolean
         Dim objProcess As Process = Nothing
         Try
-            Dim objInterpreter As ConsoleMessageInterpreter
+            Dim objInterpreter As a.WindowServiceMessageInterpreter
             Dim strArguments As String
-            objInterpreter = New ConsoleMessageInterpreter(Area, Argument, Method, Parameters)
+            objInterpreter = New a.WindowServiceMessageInterpreter(Area, Argument, Method, Parameters)
             strArguments = objInterpreter.Interpret()
             objProcess = New Process()
             With objProcess
