@@ -257,6 +257,14 @@ Partial Public Module mGlob
         Return "PelveraNTFSSecurityManagementSuite"
     End Function
 
+    ''' <summary>
+    ''' The database of a task's temporary tables: the suite's one database, as every
+    ''' SingleSQLDbName resource (TempScheduleInfo included) names it.
+    ''' </summary>
+    Public Function GetTempDBNameForSQL(ByVal DatabaseCreation As SQLDatabaseCreation) As String
+        Return GetDBNameForSQL(DatabaseCreation)
+    End Function
+
     ''' <summary>Runs a statement on an open Access (OLE DB) connection; False when it fails.</summary>
     Public Function ExecuteOLEDBQuery(ByVal SQLQuery As String, ByRef objcn As OleDb.OleDbConnection, Optional ByVal callingFunction As String = "") As Boolean
         Try
