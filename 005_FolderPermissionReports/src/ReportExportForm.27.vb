@@ -8,9 +8,10 @@ Partial Friend Class ReportExportForm
     ''' <summary>
     ''' Runs the scheduled task once when the form activates. It loads the task's rows, copies the
     ''' backend connection settings, and then chooses an export route from _folderPath or else
-    ''' _exportCount.
+    ''' _exportCount. Shown starts it too: Mono raises no Activated where no window manager runs
+    ''' (Xvfb), and _isLoading keeps it to one run.
     ''' </summary>
-    Private Async Sub Activate_Renamed() Handles MyBase.Activated
+    Private Async Sub Activate_Renamed() Handles MyBase.Activated, MyBase.Shown
 
         If Not _isCancelled Then
             End

@@ -221,7 +221,9 @@ Partial Friend Class LTGFg
 
 	Public Property ValidatorInfo As NTFSSecurityManagementSuiteCommon.ValidatorStreamInfo
 
-	Private Sub frmManagerExport_Activated(sender As Object, e As EventArgs) Handles Me.Activated
+	' Shown starts the run too: Mono raises no Activated where no window manager runs (Xvfb); the
+	' in-use flag keeps it to one run.
+	Private Sub frmManagerExport_Activated(sender As Object, e As EventArgs) Handles Me.Activated, Me.Shown
 		' Any failing step falls through to the next one, so the end log entry and Close still run
 		' after a failed grant, revoke or export.
 		On Error Resume Next

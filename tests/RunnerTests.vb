@@ -1,0 +1,67 @@
+Imports System.IO
+Imports NTFSSecurityManagementSuiteCommon
+Imports Xunit
+
+' 005 and 002_a: the scheduled runners, started as the Task Scheduler starts them (the task name
+' as the command line). Their data folder is the product folder under HOME, where the program
+' looks when no configuration names one.
+Public Class RunnerTests
+
+    Private Shared Function NewDataFolder(ByRef strHome As String) As String
+        strHome = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "runner-" & Guid.NewGuid().ToString("N"))).FullName
+        Dim strData As String = Path.Combine(strHome, "Pelvera NTFS Security Management Suite")
+        Directory.CreateDirectory(Path.Combine(strData, "Settings"))
+        mGlob.CheckandCreateDatabaseSettings(Path.Combine(strData, "Settings", "SQLServerDetails.xml"), "MDB", True)
+        Return strData
+    End Function
+
+    Private Shared Sub RunScheduler(ByVal strExe As String, ByVal strTaskName As String, ByVal strHome As String)
+        Dim objProcess As New Process()
+        objProcess.StartInfo.FileName = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, strExe)
+        objProcess.StartInfo.Arguments = strTaskName
+        objProcess.StartInfo.UseShellExecute = False
+        objProcess.StartInfo.EnvironmentVariables("HOME") = strHome
+        objProcess.StartInfo.EnvironmentVariables("MONO_IOMAP") = "all"
+        objProcess.Start()
+        Assert.True(objProcess.WaitForExit(180000), strExe & " did not finish")
+    End Sub
+
+    Private Shared Sub Execute(ByVal strDatabase As String, ByVal ParamArray strStatements() As String)
+        Dim objConnection As Object = CreateObject("ADODB.Connection")
+        objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strDatabase)
+        For Each strStatement As String In strStatements
+            objConnection.Execute(strStatement)
+        Next
+        objConnection.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ManagerScheduler_ReadsTheSavedGrantTaskAndRunsItThroughPermissionAnalyser()
+        Dim strHome As String = Nothing
+        Dim strData As String = NewDataFolder(strHome)
+        Dim strExport As String = Path.Combine(strHome, "Export")
+        Dim strFolder As String = Directory.CreateDirectory(Path.Combine(strHome, "Shares", "HR")).FullName
+        mGlob.CheckandCreateTaskSettings(Path.Combine(strData, "Schedules.XML"), "Grant HR", "MDB", True)
+        Dim objSchedule As New NTFSManagerAnalyser.DataHandler
+        objSchedule.GStr_Path = strData & Path.DirectorySeparatorChar
+        objSchedule.CheckDb("Schedule")
+        Execute(objSchedule.DbName("Schedule"),
+                "Insert into [tblScheduleMain] ([TaskName], [TaskType]) values ('Grant HR', 'Grant Permissions')",
+                "Insert into [tblManagerScheduledReports] ([TaskName], [Report Name], [Export], [Export Path], [Export Format]) values ('Grant HR', 'Report211', 'Y', '" & strExport & "', 'CSV')",
+                "Insert into [tblManagerSharedFoldersList] ([TaskName], [ReportID], [ServerName], [Folder Path]) values ('Grant HR', 'Report211', 'SRV', '" & strFolder & "')",
+                "Insert into [tblManagerAccountsList] ([TaskName], [ReportID], [ServerName], [Account Name]) values ('Grant HR', 'Report211', 'SRV', 'CORP\hr-staff')",
+                "Insert into [tblManagerAceTypes] ([TaskName], [Name]) values ('Grant HR', 'Allow')")
+
+        RunScheduler("NTFSManagerSchedule.exe", "Grant HR", strHome)
+
+        Dim strRuns() As String = Directory.GetDirectories(Path.Combine(strExport, "Grant HR"))
+        Assert.Single(strRuns)
+        Dim strStatus As String = File.ReadAllText(Path.Combine(strRuns(0), "TaskStatus.txt"))
+        Assert.Contains("Task Name: Grant HR", strStatus)
+        Assert.Contains(strFolder, strStatus)
+        Assert.Contains("CORP\hr-staff", strStatus)
+        ' Written after PermissionAnalyser.Collect("GrantRulesTaskScheduler") has returned.
+        Assert.Contains("Task Status:", strStatus)
+    End Sub
+
+End Class
