@@ -6,7 +6,7 @@ Partial Friend Class ReportExportForm
 
     Private _evaluationComputers As New Dictionary(Of String, String)
 
-    Private _dbConnection As New OleDb.OleDbConnection()
+    Private _dbConnection As OleDb.OleDbConnection
 
     Public Sub New()
         InitializeComponent()
