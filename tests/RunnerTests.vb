@@ -36,6 +36,28 @@ Public Class RunnerTests
     End Sub
 
     <Fact>
+    Public Sub ReportScheduler_RunsASavedTaskAndWritesItsExport()
+        Dim strHome As String = Nothing
+        Dim strData As String = NewDataFolder(strHome)
+        Dim strExport As String = Path.Combine(strHome, "Export")
+        mGlob.CheckandCreateTaskSettings(Path.Combine(strData, "Schedules.XML"), "Servers", "MDB", True)
+        Dim objSchedule As New NTFSAuditorManager.DataHandler
+        objSchedule.GStr_Path = strData & Path.DirectorySeparatorChar
+        objSchedule.CheckDb("Schedule")
+        Execute(objSchedule.DbName("Schedule"),
+                "Insert into [tblScheduleMain] ([TaskName], [TaskType]) values ('Servers', 'Built-in')",
+                "Insert into [tblScheduledReports] ([TaskName], [Report Name], [Export], [Export Path], [Export Format], [Print], [Printer], [Email], [Email Format], [To Address], [From Address], [Mail Subject], [Mail Body], [SMTP Server], [Is Zip]) values ('Servers', 'Report3', 'Y', '" & strExport & "', 'CSV', 'N', '', 'N', '', '', '', '', '', '', 'N')",
+                "Insert into [tblSchedules] ([TaskName], [Src Name], [STab]) values ('Servers', '\\SRV1', 'Report3')")
+
+        RunScheduler("NTFSAuditorSchedule.exe", "Servers", strHome)
+
+        Dim strRuns() As String = Directory.GetDirectories(Path.Combine(strExport, "Servers"))
+        Assert.Single(strRuns)
+        Assert.True(File.Exists(Path.Combine(strRuns(0), "List of Windows Servers.csv")))
+        Assert.Contains("Task Name: Servers", File.ReadAllText(Path.Combine(strRuns(0), "TaskInfo(List of Windows Servers).txt")))
+    End Sub
+
+    <Fact>
     Public Sub ManagerScheduler_ReadsTheSavedGrantTaskAndRunsItThroughPermissionAnalyser()
         Dim strHome As String = Nothing
         Dim strData As String = NewDataFolder(strHome)
