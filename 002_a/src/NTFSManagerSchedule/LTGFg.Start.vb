@@ -59,11 +59,11 @@ Partial Friend Class LTGFg
         Try
             If BackEndDatabase = 0 Then
                 objCn = CreateObject("ADODB.Connection")
-                If Not OpenConnection(objCn, CurrentPath(objDH.DbName("ViewReport"), True)) Then Exit Sub
+                If Not OpenConnection(objCn, objDH.DbName("ViewReport")) Then Exit Sub
                 objCmd = CreateObject("ADODB.Command")
                 objCmd.CommandText = "SELECT * FROM [tblViewReport] WHERE [TaskName] = ?"
             Else
-                If Not OpenDBConnectionEx(objCn, CurrentPath(objDH.SingleSQLDbName("ViewReport"), True)) Then Exit Sub
+                If Not OpenDBConnectionEx(objCn, objDH.SingleSQLDbName("ViewReport")) Then Exit Sub
                 objCmd = CreateObject("ADODB.Command")
                 objCmd.CommandText = "SELECT * FROM [ViewReporttblViewReport] WHERE [TaskName] = ?"
             End If

@@ -217,9 +217,9 @@ Partial Friend Class LTGFg
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 'Create the connection file...
                 dbConnection = CreateObject("ADODB.Connection") 'ADODB.Connection 
-                ExportStatus = OpenConnection(dbConnection, CurrentPath(objDH.DbName("ViewReport"), True))
+                ExportStatus = OpenConnection(dbConnection, objDH.DbName("ViewReport"))
             Else
-                ExportStatus = OpenDBConnectionEx(dbConnection, CurrentPath(objDH.SingleSQLDbName("ViewReport"), True))
+                ExportStatus = OpenDBConnectionEx(dbConnection, objDH.SingleSQLDbName("ViewReport"))
             End If
 
             If ExportStatus Then
@@ -386,9 +386,9 @@ Partial Friend Class LTGFg
                 'Create the connection file...
                 dbConnection = CreateObject("ADODB.Connection") 'ADODB.Connection 
 
-                ExportStatus = OpenConnection(dbConnection, CurrentPath(objDH.DbName("ViewReport"), True))
+                ExportStatus = OpenConnection(dbConnection, objDH.DbName("ViewReport"))
             Else
-                ExportStatus = OpenDBConnectionEx(dbConnection, CurrentPath(objDH.SingleSQLDbName("ViewReport"), True))
+                ExportStatus = OpenDBConnectionEx(dbConnection, objDH.SingleSQLDbName("ViewReport"))
             End If
 
 
