@@ -7,7 +7,7 @@ Partial Friend Class ReportExportForm
     Private Sub GetUserAndShareListSelectionProperties(ByRef taskName As String, ByRef reportName As String, Optional ByRef categoryId As Object = Nothing, Optional ByRef usersListRequired As Object = Nothing, _
    Optional ByRef sharesListRequired As Object = Nothing)
         Dim conn As Object = Nothing
-        Dim reports As NTFSAuditorManager.Reports
+        Dim reports As Object
         Dim rs As Object = Nothing
 
         Dim category As ReportCategory

@@ -390,7 +390,7 @@ Partial Friend Class ReportExportForm
         Dim strExpiredAccounts As Boolean = False
         Dim blnIncludefilesOwner As Boolean = False
         'Pour stocker le rapport
-        Dim objReports As NTFSAuditorManager.Reports
+        Dim objReports As Object
         Dim fo As Boolean
         Dim nu As Integer
         Dim DBTable As String

@@ -47,7 +47,7 @@ Partial Friend Class ReportExportForm
 		Dim IncludeExpiredAccounts As Boolean = False
 		Dim blnIncludeOwnerforF As Boolean = False
 		Dim varArrSkippedFolderList As Object() = Nothing
-		Dim objReports214 As NTFSAuditorManager.Reports = Nothing
+		Dim objReports214 As Object = Nothing
 		Dim strIncludeNestedMembers As String = CStr(False)
 		Dim strAncestorsString1 As String = ""
 		Dim strExlcudeFileTypes1 As String = ""

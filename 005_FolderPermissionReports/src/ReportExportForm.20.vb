@@ -167,7 +167,7 @@ Partial Friend Class ReportExportForm
     ''' </summary>
     Private Sub GetScheduledReportUserAndShareListProperties(ByRef TaskName As String, ByRef ReportName As String, Optional ByRef IsUsersListRequired As Object = Nothing, Optional ByRef IsSharesListRequired As Object = Nothing)
         Dim adoConn As Object = Nothing
-        Dim rptObj As Reports
+        Dim rptObj As Object
         Dim adoRs As Object = Nothing
         Try
             If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
@@ -232,7 +232,7 @@ Partial Friend Class ReportExportForm
     ''' </summary>
     Private Sub RunScheduledTask()
         On Error Resume Next
-        Dim rptObj As Reports
+        Dim rptObj As Object
         Dim gstrExportPath2 As String
 
         With _dataHandler

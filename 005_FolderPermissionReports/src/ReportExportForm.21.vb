@@ -12,7 +12,7 @@ Partial Class ReportExportForm
         ' later steps can run after an earlier one has failed.
         On Error Resume Next
         Dim sharesListRequired As Boolean, usersListRequired As Boolean, printerFound As Boolean
-        Dim printer As Object, reports As NTFSAuditorManager.Reports, selectedPrinter As String
+        Dim printer As Object, reports As Object, selectedPrinter As String
         Dim domainOrHost As String = "", attachReport As Boolean, permissionTable As DataTable, printerEnumerator As System.Collections.IEnumerator
         selectedPrinter = ""
 

@@ -36,7 +36,7 @@ Partial Friend Class ReportExportForm
         Dim ExportA As Object = Nothing
         Dim varSharedFoldersList() As Object = Nothing
         Dim booOBJ As Boolean
-        Dim Permreports As Reports
+        Dim Permreports As Object
         Dim EffectivePermission As Boolean = False
         Dim NormalPermission As Boolean = False
         Dim GrdExport As Boolean = False

@@ -130,7 +130,7 @@ ErrHandler:
         On Error GoTo ErrHandler
         Dim blnRetVal As Boolean, blnRetVal1 As Boolean, blnRetVal2 As Boolean, bAppendRowsOnOutput As Boolean, ExportExcel As Boolean, blnHideIdentical As Boolean, blnExcludeInheritance As Boolean, blnIncludeMember As Boolean, blnIncludeFiles As Boolean
         Dim CanIncludeErrors As String, sAccessType As String
-        Dim oReports As NTFSAuditorManager.Reports
+        Dim oReports As Object
         Dim iRetVal As Integer
         Dim sTypeStr As String, strDocName As String, strSID As String, strPermAdv As String, strInclInh As String, strRunSysDate As String, sExcludeGroupStr As String, strInheritedFrom As String
         Dim aryTemp As Object() = Nothing

@@ -119,7 +119,7 @@ Partial Friend Class ReportExportForm
     ''' </summary>
     Private Async Function GetSelectionPropertiesAsync() As Task
 
-        Dim reports As NTFSAuditorManager.Reports = New NTFSAuditorManager.Reports
+        Dim reports As Object = New NTFSAuditorManager.Reports
 
         Try
             Dim strExportPath As String
@@ -255,7 +255,7 @@ Partial Friend Class ReportExportForm
             ' Without this it would not show until the method finished.
             Refresh()
 
-            Dim reports As New NTFSAuditorManager.Reports
+            Dim reports As Object = New NTFSAuditorManager.Reports
             reports.GObj_DataHandler = _dataHandler
 
             ADConnectionManager.BackEndDatabase = DataAccessHelper.BackEndDatabase
@@ -390,7 +390,7 @@ Partial Friend Class ReportExportForm
         Dim varEnumeratedSharedFoldersList As Object() = Nothing
         Dim bIncludeSummary As Boolean = True
 
-        Dim reports As NTFSAuditorManager.Reports
+        Dim reports As Object
         Dim sSQL_TblTaskInfo As String
         Dim X As Integer
 
