@@ -57,4 +57,16 @@ Partial Public Class RunnerTests
         Assert.Contains("Task Name: Servers", File.ReadAllText(Path.Combine(strRuns(0), "TaskInfo(List of Windows Servers).txt")))
     End Sub
 
+    <Fact>
+    Public Sub ReportScheduler_EndsWithoutExportForATaskMissingFromSchedulesXml()
+        Dim strHome As String = Nothing
+        Dim strData As String = NewDataFolder(strHome)
+        mGlob.CheckandCreateTaskSettings(Path.Combine(strData, "Schedules.XML"), "Servers", "MDB", True)
+
+        RunScheduler("NTFSAuditorSchedule.exe", "Shares", strHome)
+
+        Assert.False(Directory.Exists(Path.Combine(strHome, "Export")))
+        Assert.False(File.Exists(Path.Combine(strData, "PelveraNTFSSecurityManagementSuiteErrorLog.Log")) AndAlso File.ReadAllText(Path.Combine(strData, "PelveraNTFSSecurityManagementSuiteErrorLog.Log")).Contains("Schedule Start"))
+    End Sub
+
 End Class
