@@ -257,12 +257,9 @@ Partial Public Module mGlob
         Return "PelveraNTFSSecurityManagementSuite"
     End Function
 
-    ''' <summary>
-    ''' The database of a task's temporary tables: the suite's one database, as every
-    ''' SingleSQLDbName resource (TempScheduleInfo included) names it.
-    ''' </summary>
+    ''' <summary>The SQL Server database that holds the temporary (schedule-input) tables.</summary>
     Public Function GetTempDBNameForSQL(ByVal DatabaseCreation As SQLDatabaseCreation) As String
-        Return GetDBNameForSQL(DatabaseCreation)
+        Return GetDBNameForSQL(DatabaseCreation) & "Temp"
     End Function
 
     ''' <summary>Runs a statement on an open Access (OLE DB) connection; False when it fails.</summary>
