@@ -7,7 +7,7 @@ Imports NTFSSecurityManagementSuiteCommon
 Namespace NTFSManagerSchedule
 Partial Friend Class LTGFg
     Inherits System.Windows.Forms.Form
-    Dim ad As DataHandler
+    Dim ad As Object
     ''' <summary>
     ''' Task name whose rows are copied; both methods filter the source table by it.
     ''' </summary>
