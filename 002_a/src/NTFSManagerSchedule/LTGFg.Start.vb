@@ -48,8 +48,8 @@ Partial Friend Class LTGFg
     End Function
 
     ''' <summary>
-    ''' Writes the task's rows of the permission change report (tblViewReport, filled by
-    ''' AddGrantScheduleReport/AddRevokeScheduleReport) to "task name.CSV" in the export folder.
+    ''' Writes the permission change report (tblViewReport, one row per grant or revoke run that
+    ''' AddGrantScheduleReport/AddRevokeScheduleReport add) to "task name.CSV" in the export folder.
     ''' </summary>
     Private Sub CreateReportFromSQLtoExcel(ByVal strExportPath As String)
         Dim objCn As Object = Nothing
@@ -61,14 +61,13 @@ Partial Friend Class LTGFg
                 objCn = CreateObject("ADODB.Connection")
                 If Not OpenConnection(objCn, objDH.DbName("ViewReport")) Then Exit Sub
                 objCmd = CreateObject("ADODB.Command")
-                objCmd.CommandText = "SELECT * FROM [tblViewReport] WHERE [TaskName] = ?"
+                objCmd.CommandText = "SELECT * FROM [tblViewReport]"
             Else
                 If Not OpenDBConnectionEx(objCn, objDH.SingleSQLDbName("ViewReport")) Then Exit Sub
                 objCmd = CreateObject("ADODB.Command")
-                objCmd.CommandText = "SELECT * FROM [ViewReporttblViewReport] WHERE [TaskName] = ?"
+                objCmd.CommandText = "SELECT * FROM [ViewReporttblViewReport]"
             End If
             objCmd.ActiveConnection = objCn
-            objCmd.Parameters.Append(objCmd.CreateParameter("TaskName", 202, 1, 255, Bf09OZ))
             objRs = objCmd.Execute()
             For intField As Integer = 0 To objRs.Fields.Count - 1
                 dtReport.Columns.Add(objRs.Fields(intField).Name)
