@@ -3,14 +3,30 @@ Imports NTFSSecurityManagementSuiteCommon
 Imports Xunit
 
 ' 005 and 002_a: the scheduled runners, started as the Task Scheduler starts them (the task name
-' as the command line). Their data folder is the product folder under HOME, where the program
-' looks when no configuration names one.
+' as the command line). A started program takes its data folder from the configuration file in
+' the common application data folder (where the installer's ProgramData points); each test names
+' its own folder there and puts back what was there before.
 Partial Public Class RunnerTests
+    Implements IDisposable
 
-    Private Shared Function NewDataFolder(ByRef strHome As String) As String
+    Private ReadOnly mConfigFile As String = Path.Combine(mGlob.RetrieveDataFromInstallState("ProgramData"), mGlob.CONFIG_FILE)
+    Private ReadOnly mConfigBefore As Byte()
+
+    Public Sub New()
+        If File.Exists(mConfigFile) Then mConfigBefore = File.ReadAllBytes(mConfigFile)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If mConfigBefore Is Nothing Then File.Delete(mConfigFile) Else File.WriteAllBytes(mConfigFile, mConfigBefore)
+    End Sub
+
+    Private Function NewDataFolder(ByRef strHome As String) As String
         strHome = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "runner-" & Guid.NewGuid().ToString("N"))).FullName
         Dim strData As String = Path.Combine(strHome, "Pelvera NTFS Security Management Suite")
         Directory.CreateDirectory(Path.Combine(strData, "Settings"))
+        mGlob.CommonAppDataPath = Path.GetDirectoryName(mConfigFile)
+        ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = strData
+        ProductConfiguration.ConfigurationManager.Serialize()
         mGlob.CheckandCreateDatabaseSettings(Path.Combine(strData, "Settings", "SQLServerDetails.xml"), "MDB", True)
         Return strData
     End Function
