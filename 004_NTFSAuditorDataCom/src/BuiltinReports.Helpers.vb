@@ -1407,4 +1407,23 @@ Partial Public Class BuiltinReports
                         End Sub)
     End Function
 
+    ''' <summary>The effective rows of a folder's accounts from its sorted rule lists (GetUsersEffectivePermissionFromDictionary).</summary>
+    Private Sub ProcessUserAndGroupsFromAceListUsingDictionary(ByRef lstUserExplicit As Dictionary(Of String, String), ByRef lstUserPermissions As Dictionary(Of String, String), ByRef lstGroupExplicit As Dictionary(Of String, String), ByRef lstGroupPermissions As Dictionary(Of String, String), ByRef lstWellknownAccountExplicit As Dictionary(Of String, String), ByRef lstWellknownAccountPermissions As Dictionary(Of String, String), ByRef totalNoOfUsers As String, ByRef totalNoOfGroups As String, ByVal strPath As String, ByVal strDefaultDomainName As String, ByVal strInheritedFrom As String, ByVal lstWellknownAccount As Object, ByVal strDomainName As String)
+        GetUsersEffectivePermissionFromDictionary(lstUserExplicit, lstUserPermissions, lstGroupExplicit, lstGroupPermissions, lstWellknownAccountExplicit, lstWellknownAccountPermissions, totalNoOfUsers, totalNoOfGroups, strPath, AssignedServerName, strInheritedFrom, IIf(String.IsNullOrEmpty(strDomainName), strDefaultDomainName, strDomainName))
+    End Sub
+
+    ''' <summary>One user's effective row (with the groups it got rights through), counted in totalNoOfUsers.</summary>
+    Private Sub WriteUserEffectivePermission(ByVal dicUserPermissions As Dictionary(Of String, String), ByVal strUserSid As String, ByVal strDomainName As String, ByVal strServerName As String, ByRef totalNoOfUsers As String, ByRef totalNoOfGroups As String, ByVal strPath As String, ByVal strInheritedText As String, ByVal strInheritedFrom As String)
+        EnumerateAllAppliesToUserPermission(dicUserPermissions, strDomainName, TYPE_FOLDER, strUserSid, strDomainName, strServerName, strPath, strInheritedText, Nothing, String.Empty)
+        totalNoOfUsers = CStr(Val(totalNoOfUsers) + 1)
+    End Sub
+
+    ''' <summary>The effective rows of the groups or well-known accounts on the folder, counted in totalNoOfGroups.</summary>
+    Private Sub WriteAccountPermissions(ByVal dicPermissions As Dictionary(Of String, String), ByVal dicAccounts As Dictionary(Of String, String), ByRef totalNoOfUsers As String, ByRef totalNoOfGroups As String, ByVal strPath As String, ByVal strInheritedFrom As String, ByVal strServerName As String, ByVal strDomainName As String)
+        For Each strSid As String In dicAccounts.Keys
+            EnumerateAllAppliesToUserPermission(dicPermissions, strDomainName, TYPE_FOLDER, strSid, strDomainName, strServerName, strPath, "Explicitly assigned", Nothing, String.Empty)
+            totalNoOfGroups = CStr(Val(totalNoOfGroups) + 1)
+        Next
+    End Sub
+
 End Class

@@ -53,8 +53,8 @@ Partial Public Class BuiltinReports
                 ' strName and strIdentityClass are declared outside the loop and never
                 ' cleared. The class test below relies on this call setting them for every
                 ' rule.
-                GetTrusteeDetailFromSid(CType(objRule.IdentityReference, SecurityIdentifier), servername, strName, strIdentityClass, "")
-                strAccessType = GetCustomAccessRightString(objRule.FileSystemRights)
+                TranslateAccountSid(CType(objRule.IdentityReference, SecurityIdentifier), servername, strName, strIdentityClass, "")
+                strAccessType = GetAceRights(objRule.FileSystemRights)
                 strIdentityName = strAccessType
 
                 If objRule.AccessControlType = AccessControlType.Allow Then
@@ -322,7 +322,7 @@ Partial Public Class BuiltinReports
                         ' A malformed SID string throws here. That abandons the remaining fb
                         ' entries through the outer Catch.
                         Dim objSecurityIdentifier = New SecurityIdentifier(strTempObjectSid)
-                        GetTrusteeDetailFromSid(objSecurityIdentifier, defaultDomainName, strObjectName, strObjectClass1, "")
+                        TranslateAccountSid(objSecurityIdentifier, defaultDomainName, strObjectName, strObjectClass1, "")
                         ' An untranslated account is only logged. It is then dropped by the
                         ' name comparison below, because "Unknown Account" will not match the
                         ' fb key.
