@@ -57,21 +57,21 @@ Partial Public Class BuiltinReports
                 objectName = Path.GetFileName(objectName)
             End If
 
-            If (Not ip(objectPath)) Then
-                ' mn runs only when kq returns True.
-                If (kq(MainTable, sourceName, shareName, objectName, objectPath, ownerName, "", "")) Then
-                    Call mn(shareName, objectName, objectPath, sourceName, ownerName)
+            If (Not IsAuditSameAsParent(objectPath)) Then
+                ' ListFileAuditEntries runs only when InsertAuditItem returns True.
+                If (InsertAuditItem(MainTable, sourceName, shareName, objectName, objectPath, ownerName, "", "")) Then
+                    Call ListFileAuditEntries(shareName, objectName, objectPath, sourceName, ownerName)
                 End If
             Else
-                ' When ip is true, rows get "Same as parent" text and flag "Yes" unless
-                ' skipInheritedEntry is set, in which case nothing is recorded. The kq result is
+                ' When IsAuditSameAsParent is true, rows get "Same as parent" text and flag "Yes" unless
+                ' skipInheritedEntry is set, in which case nothing is recorded. The InsertAuditItem result is
                 ' not checked here.
                 If (Not (skipInheritedEntry)) Then
                     permissionText = SAME_AS_PARENT
                     accessText = SAME_AS_PARENT
                     inheritedFlag = YES
-                    Call kq(MainTable, sourceName, shareName, objectName, objectPath, ownerName, "", accessText)
-                    Call ko(accessText, shareName, objectName, objectPath, sourceName, permissionText, "", "", inheritedFlag, TYPE_FOLDER)
+                    Call InsertAuditItem(MainTable, sourceName, shareName, objectName, objectPath, ownerName, "", accessText)
+                    Call InsertAuditEntry(accessText, shareName, objectName, objectPath, sourceName, permissionText, "", "", inheritedFlag, TYPE_FOLDER)
                 End If
             End If
 
