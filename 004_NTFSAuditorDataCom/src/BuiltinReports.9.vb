@@ -78,8 +78,8 @@ Partial Public Class BuiltinReports
                 ' The cast is valid because the rules were requested as SecurityIdentifier. WID
                 ' receives the account type. An ACE whose type is not "Alias", "Group", "User" or
                 ' "Well Known Sid" is left out of every map.
-                GetTranslatedAccountNameAndTypeUsingDictionary(CType(FileFolderDetails.IdentityReference, SecurityIdentifier), assetServerName, SID, WID, "")
-                factype = GetFolderFileRights(FileFolderDetails.FileSystemRights)
+                TranslateAccountSid(CType(FileFolderDetails.IdentityReference, SecurityIdentifier), assetServerName, SID, WID, "")
+                factype = GetAceRights(FileFolderDetails.FileSystemRights)
                 atType = factype
 
                 ' Any rule that is not Allow is filed under the Deny suffixes.
@@ -319,7 +319,7 @@ Partial Public Class BuiltinReports
                         ' The SecurityIdentifier constructor throws on a string that is not a
                         ' valid SID. The outer Catch then ends processing of this whole asset.
                         Dim secID As SecurityIdentifier = New SecurityIdentifier(Tempresult)
-                        GetTranslatedAccountNameAndTypeUsingDictionary(secID, serverName, sec_group, ActType, "")
+                        TranslateAccountSid(secID, serverName, sec_group, ActType, "")
 
                         If String.Equals(sec_group, UNKNOWN_ACCOUNT, StringComparison.InvariantCultureIgnoreCase) Then
                             WriteToLog(Err.Number, "Unable to translate the account" & Space(1) & ReportLevel1 & Space(1) & "on" & Space(1) & serverName, "Built-in Reports", "SeperateUserAndGroupsFromAceListUsingDictionaryFolderFile")

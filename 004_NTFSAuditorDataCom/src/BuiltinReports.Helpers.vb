@@ -1426,4 +1426,33 @@ Partial Public Class BuiltinReports
         Next
     End Sub
 
+    ''' <summary>The names of the groups (and aliases) the item's access rules name, joined with ";".</summary>
+    Private Sub GetUsersAndGroups_UsingDictionaryFromAuthRules(ByVal objSecurity As System.Security.AccessControl.FileSystemSecurity, ByVal strServerName As String, ByRef strGroupNames As String)
+        Dim lstGroups As New List(Of String)
+        For Each objRule As System.Security.AccessControl.FileSystemAccessRule In objSecurity.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
+            Dim strName As String = String.Empty
+            Dim strType As String = String.Empty
+            TranslateAccountSid(CType(objRule.IdentityReference, System.Security.Principal.SecurityIdentifier), strServerName, strName, strType)
+            If (strType = "Group" OrElse strType = "Alias") AndAlso Not lstGroups.Contains(strName) Then lstGroups.Add(strName)
+        Next
+        strGroupNames = String.Join(";", lstGroups)
+    End Sub
+
+    ''' <summary>One user's effective row of a file or folder (asset) with the groups it got rights through.</summary>
+    Private Sub GetAcevaluesFom_PlaceHolder_FileFolder(ByVal strServerName As String, ByVal dicUserPermissions As Dictionary(Of String, String), ByVal strUserSid As String, ByVal strDomainName As String, ByVal strAssetID As String, ByVal strAssetType As String, ByVal strAssetName As String, ByVal strInheritedText As String, ByVal strGroupNames As String)
+        EnumerateAllAppliesToUserPermission(dicUserPermissions, strDomainName, strAssetType, strUserSid, strDomainName, strServerName, strAssetName, strInheritedText, Nothing, String.Empty)
+    End Sub
+
+    ''' <summary>The effective rows of the groups or well-known accounts on a file or folder (asset).</summary>
+    Private Sub GetEffectivePermissionForGroupMember(ByVal strServerName As String, ByVal dicPermissions As Dictionary(Of String, String), ByVal dicAccounts As Dictionary(Of String, String), ByVal strAssetID As String, ByVal strAssetType As String, ByVal strAssetName As String)
+        For Each strSid As String In dicAccounts.Keys
+            EnumerateAllAppliesToUserPermission(dicPermissions, String.Empty, strAssetType, strSid, String.Empty, strServerName, strAssetName, "Explicitly assigned", Nothing, String.Empty)
+        Next
+    End Sub
+
+    ''' <summary>Report225's effective rows of a file or folder: GetUsersEffectivePermissionFromDictionary_FileFolder on its sorted rule maps.</summary>
+    Private Sub GetEffectivePermissionSingleReportType225(ByRef dicUsers As Dictionary(Of String, String), ByRef dicUserPermissions As Dictionary(Of String, String), ByRef dicAliases As Dictionary(Of String, String), ByRef dicAliasPermissions As Dictionary(Of String, String), ByRef dicWellKnownSids As Dictionary(Of String, String), ByRef dicWellKnownPermissions As Dictionary(Of String, String), ByRef strAssetID As String, ByRef strAssetType As String, ByVal strAssetName As String, ByVal strDomainName As String, ByVal dicEffectivePermission As Dictionary(Of String, String), ByVal strGroupNames As String, ByVal strServerName As String)
+        GetUsersEffectivePermissionFromDictionary_FileFolder(strServerName, dicUsers, dicUserPermissions, dicAliases, dicAliasPermissions, dicWellKnownSids, dicWellKnownPermissions, strAssetID, strAssetType, strAssetName, strDomainName, strGroupNames)
+    End Sub
+
 End Class
