@@ -49,7 +49,7 @@ Partial Public Class BuiltinReports
                 rules = ac.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
             End If
 
-            GetFolderSIDPermissions(ac, strSharePath, NestedUsers)
+            GetUsersAndGroups_UsingDictionaryFromAuthRules(ac, strSharePath, NestedUsers)
 
 
 #Region "write to console"
@@ -81,10 +81,10 @@ Partial Public Class BuiltinReports
 
 
             'Skip the folders already scanned for empty folder option
-            If Not skiptheFolder(DirectoryPath) Then
+            If Not AllowOnlyNonsecurityAudit(DirectoryPath) Then
 
                 ' The update runs only when the insert reports success.
-                If SqlInsertFolderListedPermissions(MainTable, strSharePath, FolderNameddata, FolderPathSqlname, DirectoryPath, NestedUsers, "", "") Then
+                If InsertAuditItem(MainTable, strSharePath, FolderNameddata, FolderPathSqlname, DirectoryPath, NestedUsers, "", "") Then
                     SqlUpdateFolderListedPermissions(FolderNameddata, FolderPathSqlname, DirectoryPath, strSharePath, NestedUsers)
 
                 End If
@@ -108,15 +108,15 @@ Partial Public Class BuiltinReports
                     ' m_ACLdata is checked again after GetSelectedAccountsFromDB, so the entry is
                     ' written only if it is True afterwards.
                     If m_ACLdata Then
-                        SqlInsertFolderListedPermissions(MainTable, strSharePath, FolderNameddata, FolderPathSqlname, DirectoryPath, NestedUsers, "", AccessTypedata)
-                        PostAccessEntry(AccessTypedata, FolderNameddata, FolderPathSqlname, DirectoryPath, strSharePath, inheritedfromdata, "", "", PermissionValue, "Folder")
+                        InsertAuditItem(MainTable, strSharePath, FolderNameddata, FolderPathSqlname, DirectoryPath, NestedUsers, "", AccessTypedata)
+                        InsertAuditEntry(AccessTypedata, FolderNameddata, FolderPathSqlname, DirectoryPath, strSharePath, inheritedfromdata, "", "", PermissionValue, "Folder")
                     Else
 
                         GetSelectedAccountsFromDB(ACEType, strSharePath, MainTable, GetNestedUsers)
 
                         If m_ACLdata Then
-                            SqlInsertFolderListedPermissions(MainTable, strSharePath, FolderNameddata, FolderPathSqlname, DirectoryPath, NestedUsers, "", AccessTypedata)
-                            PostAccessEntry(AccessTypedata, FolderNameddata, FolderPathSqlname, DirectoryPath, strSharePath, inheritedfromdata, "", "", PermissionValue, "Folder")
+                            InsertAuditItem(MainTable, strSharePath, FolderNameddata, FolderPathSqlname, DirectoryPath, NestedUsers, "", AccessTypedata)
+                            InsertAuditEntry(AccessTypedata, FolderNameddata, FolderPathSqlname, DirectoryPath, strSharePath, inheritedfromdata, "", "", PermissionValue, "Folder")
 
                         End If
                     End If
@@ -125,8 +125,8 @@ Partial Public Class BuiltinReports
                 End If
 ' Reached when Folderpath is empty or ACEType is "ACL".
 partacl:
-                SqlInsertFolderListedPermissions(MainTable, strSharePath, FolderNameddata, FolderPathSqlname, DirectoryPath, NestedUsers, "", AccessTypedata)
-                PostAccessEntry(AccessTypedata, FolderNameddata, FolderPathSqlname, DirectoryPath, strSharePath, inheritedfromdata, "", "", PermissionValue, "Folder")
+                InsertAuditItem(MainTable, strSharePath, FolderNameddata, FolderPathSqlname, DirectoryPath, NestedUsers, "", AccessTypedata)
+                InsertAuditEntry(AccessTypedata, FolderNameddata, FolderPathSqlname, DirectoryPath, strSharePath, inheritedfromdata, "", "", PermissionValue, "Folder")
 
 
             End If

@@ -1455,4 +1455,17 @@ Partial Public Class BuiltinReports
         GetUsersEffectivePermissionFromDictionary_FileFolder(strServerName, dicUsers, dicUserPermissions, dicAliases, dicAliasPermissions, dicWellKnownSids, dicWellKnownPermissions, strAssetID, strAssetType, strAssetName, strDomainName, strGroupNames)
     End Sub
 
+    ''' <summary>The folder's own access rules as entries of the folder-listed permission report.</summary>
+    Private Sub SqlUpdateFolderListedPermissions(ByVal strFolderName As String, ByVal strFolderPathName As String, ByVal strDirectoryPath As String, ByVal strSharePath As String, ByVal strNestedUsers As String)
+        Dim strServerName As String = GetServerNameFromUNCPath(strSharePath)
+        Dim strApplyTo As String = String.Empty
+        For Each objRule As System.Security.AccessControl.FileSystemAccessRule In System.IO.Directory.GetAccessControl(strDirectoryPath).GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
+            Dim strAccount As String = objRule.IdentityReference.Value
+            Dim strAccountType As String = String.Empty
+            TranslateAccountSid(CType(objRule.IdentityReference, System.Security.Principal.SecurityIdentifier), strServerName, strAccount, strAccountType)
+            GetObjectNameToWhichACLApplies(objRule, strApplyTo)
+            InsertAuditEntry(strAccount, strFolderName, strFolderPathName, strDirectoryPath, strServerName, InterpretAccessMask(objRule.FileSystemRights), objRule.AccessControlType.ToString(), strApplyTo, IIf(objRule.IsInherited, YES, NO), TYPE_FOLDER)
+        Next
+    End Sub
+
 End Class
