@@ -25,7 +25,7 @@ Partial Public Class BuiltinReports
         Dim strinsQuery As String = String.Empty
         Dim strGetFolderDeatils As String = String.Empty
         Try
-            Call GetSharePath(strfullpath, strGetFolderDeatils, blnEnumSubfolder)
+            Call GetLocationPath(strfullpath, strGetFolderDeatils, blnEnumSubfolder)
             strSelectQuery = "SELECT * FROM [" & ADConnectionManager.GetSQLDBName() & "].dbo." & StrTableName & " Where 1=2"
             If OpenSQLConnection(objConnection, ADConnectionManager.GetSQLDBName()) = True Then
                 strinsQuery = "Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & StrTableName & "([Host Name],[Share Name],[Folder/File Name],[Folder/File Type],[Folder/File Path],[Owner],[Share Path],[Full Path]) values (@p0,@p1,@p2,@p3,@p4,@p5,@p6,@p7)"
@@ -36,7 +36,7 @@ Partial Public Class BuiltinReports
                 AddReportParameter(command, "@p3", strFileFolderType)
                 AddReportParameter(command, "@p4", strGetFolderDeatils)
                 AddReportParameter(command, "@p5", strowner)
-                AddReportParameter(command, "@p6", strSharePath)
+                AddReportParameter(command, "@p6", strShareUNCPath)
                 AddReportParameter(command, "@p7", strfullpath)
                 command.ExecuteNonQuery()
                 If Err.Number <> 0 Then
@@ -69,7 +69,7 @@ Partial Public Class BuiltinReports
         strinsquery = String.Empty
         strselectquery = String.Empty
         Try
-            Call GetSharePath(strFileFolderPath, strGetFolderDeatils, blnMemberOfAudited)
+            Call GetLocationPath(strFileFolderPath, strGetFolderDeatils, blnMemberOfAudited)
             strselectquery = "SELECT * FROM [" & ADConnectionManager.GetSQLDBName() & "].dbo." & StrTableName & " Where 1=2"
             If OpenSQLConnection(SQLCon, ADConnectionManager.GetSQLDBName()) = True Then
                 strinsquery = "Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & StrTableName & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Effective Permissions] ,[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) values (@p0,@p1,@p2,@p3,@p4,@p5,@p6,@p7,@p8,@p9,@p10,@p11)"
@@ -116,7 +116,7 @@ Partial Public Class BuiltinReports
         Dim strinsquery As String = String.Empty
         Dim strselectquery As String = String.Empty
         Try
-            Call GetSharePath(strfullfolderpath, strGetFolderDeatils, False)
+            Call GetLocationPath(strfullfolderpath, strGetFolderDeatils, False)
             strselectquery = "SELECT * FROM [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & " Where 1=2"
             strinsquery = "Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & "([Host Name],[SecShareName],[SecFolderName],[SecFolderPath],[User/Group Name],[Effective Permissions],[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) values (" & Quotes(strServerName) & "," & Quotes(strShareName) & "," & Quotes(strFolderName) & "," & Quotes(strGetFolderDeatils) & "," & Quotes(strUserName) & "," & Quotes(strAccessType) & "," & Quotes(strMembers) & "," & Quotes(strMemberType) & "," & Quotes(strSubGroupMembers) & "," & Quotes(strAffectedFolderPath) & "," & Quotes(strfullpath) & "," & Quotes(strfullfolderpath) & ")"
             bulkins.Add(strinsquery)
@@ -163,7 +163,7 @@ Partial Public Class BuiltinReports
         Dim strGetFolderDeatils As String = String.Empty
         strinsquery = String.Empty
         Try
-            Call GetSharePath(strfullfolderpath, strGetFolderDeatils, False)
+            Call GetLocationPath(strfullfolderpath, strGetFolderDeatils, False)
             strselectquery = "SELECT * FROM [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & " Where 1=2"
             strinsquery = "Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Effective Permissions] ,[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) values (" & Quotes(strServerName) & "," & Quotes(strShareName) & "," & Quotes(strFolderName) & "," & Quotes(strGetFolderDeatils) & "," & Quotes(strUserName) & "," & Quotes(strAccessType) & "," & Quotes(strMembers) & "," & Quotes(strMemberType) & "," & Quotes(strSubGroupMembers) & "," & Quotes(strAffectedFolderPath) & "," & Quotes(strfullpath) & "," & Quotes(strfullfolderpath) & ")"
             bulkins.Add(strinsquery)
@@ -208,7 +208,7 @@ Partial Public Class BuiltinReports
     Private Sub LinkToPowerSearchDetails()
         Try
             Me.go = New BufferBlock(Of PowerSearchFolderItem)(New DataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount})
-            Me.ku2yQZ = New ActionBlock(Of PowerSearchFolderItem)(New Func(Of PowerSearchFolderItem, Task)(AddressOf ProcessPowerSearchItem), New ExecutionDataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
+            Me.ku2yQZ = New ActionBlock(Of PowerSearchFolderItem)(New Func(Of PowerSearchFolderItem, Task)(AddressOf TraverseFolderDetailsForPowerSearch), New ExecutionDataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
             go.LinkTo(ku2yQZ, New DataflowLinkOptions With {.PropagateCompletion = True})
         Catch ex As Exception
             Call WriteToLog(Err.Number, ex.Message, "Built-in Reports", "LinkToPowerSearchDetails")
@@ -218,7 +218,7 @@ Partial Public Class BuiltinReports
     Private Function TraverseFolderDetailsForPowerSearch(ByVal objFolderItem As PowerSearchFolderItem) As Task
         Try
             If Not IsNothing(objFolderItem) Then
-                Call GetFolderDetailsForPowerSearch(objFolderItem.ServerName, objFolderItem.FolderName, objFolderItem.blnHidePerm)
+                Call GetFileListedAuditPermission(objFolderItem.ServerName, objFolderItem.FolderName, objFolderItem.blnHidePerm)
             End If
         Catch ex As Exception
             Call WriteToLog(Err.Number, ex.Message, "Built-in Reports", "TraverseFolderDetailsForPowerSearch")
