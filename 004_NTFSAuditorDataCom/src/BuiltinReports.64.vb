@@ -271,7 +271,7 @@ Partial Public Class BuiltinReports
             ' The share root is always processed first. The loops below skip any entry equal to
             ' ep, ordinal and case-sensitive, so the root is not stored twice.
             ShowDetailedProgressTrack(ep, ep, "", False, False)
-            nm(strServerName, ep, blnHideIdenticalPermissions, strDomainName)
+            GetFolderObjectPermissionsForBrokenInheritance(strServerName, ep, blnHideIdenticalPermissions, strDomainName)
             ' The two branches differ only in the full-traversal call. The level-based modes use
             ' the same helpers in both.
             If IncludeFile = True Then
@@ -288,19 +288,19 @@ Partial Public Class BuiltinReports
                             Exit Sub
                         End If
                         ShowDetailedProgressTrack(ep, strFileFolder, "", False, False)
-                        If Not String.Equals(strFileFolder, ep) Then nm(strServerName, strFileFolder, blnHideIdenticalPermissions, strDomainName)
+                        If Not String.Equals(strFileFolder, ep) Then GetFolderObjectPermissionsForBrokenInheritance(strServerName, strFileFolder, blnHideIdenticalPermissions, strDomainName)
                     Next
                 ElseIf lngSubFolderLevel <> 0 Or IncludeLeaf = True Then
                     ' The first True option wins, in the order Upto, Onlyon, After, Leaf. If none
                     ' is True the list stays empty and only the root has been processed.
                     If IncludeUpto = True Then
-                        oo(strShareFolderPath, 0, lstFolders)
+                        ProcessSVFoldersUptoNLevels(strShareFolderPath, 0, lstFolders)
                     ElseIf IncludeOnlyon = True Then
-                        om(strShareFolderPath, 0, lstFolders)
+                        ProcessSVFoldersOnlyNLevels(strShareFolderPath, 0, lstFolders)
                     ElseIf IncludeAfter = True Then
-                        ol(strShareFolderPath, 0, lstFolders)
+                        ProcessSVFolderAfterNLevles(strShareFolderPath, 0, lstFolders)
                     ElseIf IncludeLeaf = True Then
-                        yYYSR(strShareFolderPath, lstFolders)
+                        ProcessSVFolderLeafNLevels(strShareFolderPath, lstFolders)
                     End If
                     For Each strFileLevelFolder In lstFolders
                         If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
@@ -308,7 +308,7 @@ Partial Public Class BuiltinReports
                             Exit Sub
                         End If
                         ShowDetailedProgressTrack(ep, strFileLevelFolder, "", False, False)
-                        If Not String.Equals(strFileLevelFolder, ep) Then nm(strServerName, strFileLevelFolder, blnHideIdenticalPermissions, strDomainName)
+                        If Not String.Equals(strFileLevelFolder, ep) Then GetFolderObjectPermissionsForBrokenInheritance(strServerName, strFileLevelFolder, blnHideIdenticalPermissions, strDomainName)
                     Next
                 End If
             Else
@@ -320,17 +320,17 @@ Partial Public Class BuiltinReports
                             Exit Sub
                         End If
                         ShowDetailedProgressTrack(ep, strFolder, "", False, False)
-                        If Not String.Equals(strFolder, ep) Then nm(strServerName, strFolder, blnHideIdenticalPermissions, strDomainName)
+                        If Not String.Equals(strFolder, ep) Then GetFolderObjectPermissionsForBrokenInheritance(strServerName, strFolder, blnHideIdenticalPermissions, strDomainName)
                     Next
                 ElseIf lngSubFolderLevel <> 0 Or IncludeLeaf = True Then
                     If IncludeUpto = True Then
-                        oo(strShareFolderPath, 0, lstFolders)
+                        ProcessSVFoldersUptoNLevels(strShareFolderPath, 0, lstFolders)
                     ElseIf IncludeOnlyon = True Then
-                        om(strShareFolderPath, 0, lstFolders)
+                        ProcessSVFoldersOnlyNLevels(strShareFolderPath, 0, lstFolders)
                     ElseIf IncludeAfter = True Then
-                        ol(strShareFolderPath, 0, lstFolders)
+                        ProcessSVFolderAfterNLevles(strShareFolderPath, 0, lstFolders)
                     ElseIf IncludeLeaf = True Then
-                        yYYSR(strShareFolderPath, lstFolders)
+                        ProcessSVFolderLeafNLevels(strShareFolderPath, lstFolders)
                     End If
                     For Each strLevelFolder In lstFolders
                         If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
@@ -338,7 +338,7 @@ Partial Public Class BuiltinReports
                             Exit Sub
                         End If
                         ShowDetailedProgressTrack(ep, strLevelFolder, "", False, False)
-                        If Not String.Equals(strLevelFolder, ep) Then nm(strServerName, strLevelFolder, blnHideIdenticalPermissions, strDomainName)
+                        If Not String.Equals(strLevelFolder, ep) Then GetFolderObjectPermissionsForBrokenInheritance(strServerName, strLevelFolder, blnHideIdenticalPermissions, strDomainName)
                     Next
                 End If
             End If

@@ -329,13 +329,13 @@ Partial Public Class BuiltinReports
                     Next
                 ElseIf (lngSubFolderError <> 0) Or IncludeLeaf Then
                     If IncludeUpto Then
-                        oo(strObjectPath, 0, strSubFolders)
+                        ProcessSVFoldersUptoNLevels(strObjectPath, 0, strSubFolders)
                     ElseIf IncludeOnlyon Then
-                        om(strObjectPath, 0, strSubFolders)
+                        ProcessSVFoldersOnlyNLevels(strObjectPath, 0, strSubFolders)
                     ElseIf IncludeAfter Then
-                        ol(strObjectPath, 0, strSubFolders)
+                        ProcessSVFolderAfterNLevles(strObjectPath, 0, strSubFolders)
                     ElseIf IncludeLeaf Then
-                        yYYSR(strObjectPath, strSubFolders)
+                        ProcessSVFolderLeafNLevels(strObjectPath, strSubFolders)
                     End If
                     For Each ssFolder In strSubFolders
                         If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
@@ -363,13 +363,13 @@ Partial Public Class BuiltinReports
                     Next
                 ElseIf (lngSubFolderError <> 0) Or IncludeLeaf Then
                     If IncludeUpto Then
-                        oo(strObjectPath, 0, strSubFolders)
+                        ProcessSVFoldersUptoNLevels(strObjectPath, 0, strSubFolders)
                     ElseIf IncludeOnlyon Then
-                        om(strObjectPath, 0, strSubFolders)
+                        ProcessSVFoldersOnlyNLevels(strObjectPath, 0, strSubFolders)
                     ElseIf IncludeAfter Then
-                        ol(strObjectPath, 0, strSubFolders)
+                        ProcessSVFolderAfterNLevles(strObjectPath, 0, strSubFolders)
                     ElseIf IncludeLeaf Then
-                        yYYSR(strObjectPath, strSubFolders)
+                        ProcessSVFolderLeafNLevels(strObjectPath, strSubFolders)
                     End If
                     For Each ssFolder In strSubFolders
                         If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then

@@ -694,13 +694,13 @@ Partial Public Class BuiltinReports
                     If lngSubFolderLevel <> 0 Or IncludeLeaf Then
 
                         If IncludeUpto Then
-                            oo(strFolderPath, 0, lstFilesCollection)
+                            ProcessSVFoldersUptoNLevels(strFolderPath, 0, lstFilesCollection)
                         ElseIf IncludeOnlyon Then
-                            om(strFolderPath, 0, lstFilesCollection)
+                            ProcessSVFoldersOnlyNLevels(strFolderPath, 0, lstFilesCollection)
                         ElseIf IncludeAfter Then
-                            ol(strFolderPath, 0, lstFilesCollection)
+                            ProcessSVFolderAfterNLevles(strFolderPath, 0, lstFilesCollection)
                         ElseIf IncludeLeaf Then
-                            yYYSR(strFolderPath, lstFilesCollection)
+                            ProcessSVFolderLeafNLevels(strFolderPath, lstFilesCollection)
 
                         End If
 
@@ -742,14 +742,14 @@ Partial Public Class BuiltinReports
                     If lngSubFolderLevel <> 0 Or IncludeLeaf Then
 
                         If IncludeUpto Then
-                            oo(strFolderPath, 0, lstFilesCollection)
+                            ProcessSVFoldersUptoNLevels(strFolderPath, 0, lstFilesCollection)
                         ElseIf IncludeOnlyon Then
-                            om(strFolderPath, 0, lstFilesCollection)
+                            ProcessSVFoldersOnlyNLevels(strFolderPath, 0, lstFilesCollection)
                         ElseIf IncludeAfter Then
-                            ol(strFolderPath, 0, lstFilesCollection)
+                            ProcessSVFolderAfterNLevles(strFolderPath, 0, lstFilesCollection)
 
                         ElseIf IncludeLeaf Then
-                            yYYSR(strFolderPath, lstFilesCollection)
+                            ProcessSVFolderLeafNLevels(strFolderPath, lstFilesCollection)
                         End If
                         ' This check runs once before the loop, unlike the branches above. A stop
                         ' request made during the loop takes effect only after every collected
