@@ -87,17 +87,17 @@ Partial Public Class BuiltinReports
 
         Try
 
-            ' The share name is taken from tUncPath, the root being scanned, while strShareName
+            ' The share name is taken from strShareUNCPath, the root being scanned, while strShareName
             ' below comes from the folder being examined.
-            strShareFolderName = GetShareFolderNameFromUNCPath(tUncPath)
+            strShareFolderName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strShareFolderName = IO.Path.GetFileName(strShareFolderName)
-            GetSitePathFromFolderPath(strSubFolderPath, strSitePath)
+            GetLocationPath(strSubFolderPath, strSitePath)
 
             ' When the folder is the share root itself, the UNC path is used as it is. Otherwise
             ' sharePath is built from the parent directory of the share-relative path, with the
             ' leading \\ restored.
-            If String.Equals(tUncPath, strSubFolderPath) Then
-                sharePath = tUncPath
+            If String.Equals(strShareUNCPath, strSubFolderPath) Then
+                sharePath = strShareUNCPath
                 strShareName = GetShareFolderNameFromUNCPath(strSubFolderPath)
                 strShareName = IO.Path.GetFileName(strShareName)
             Else
@@ -238,11 +238,11 @@ Partial Public Class BuiltinReports
             If Not String.IsNullOrEmpty(txtCancel.Text.Trim) Then
                 tBoolCancel = True
             End If
-            GetSitePathFromFolderPath(strSubFolderPath, strSitePath)
+            GetLocationPath(strSubFolderPath, strSitePath)
             ' Both explicit and inherited rules are read here, whatever ExcludeInheritance is set
             ' to, so that inherited entries can be detected.
             objAuthRules = objDACL.GetAccessRules(True, True, GetType(SecurityIdentifier))
-            strRootShareName = GetShareFolderNameFromUNCPath(tUncPath)
+            strRootShareName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strRootShareName = IO.Path.GetFileName(strRootShareName)
             ' This collects the account names of all inherited rules into lstInheritedAccounts.
             GetExplicitAccessControlEntry(objAuthRules, strServerName, lstInheritedAccounts)
@@ -253,7 +253,7 @@ Partial Public Class BuiltinReports
                 For Each rule As FileSystemAccessRule In objAuthRules
                     TranslateAccountSid(rule.IdentityReference, strServerName, strUserName, strAccountType, "")
                     bIsExplicit = False
-                    strPermissions = getFilesystemRightsAndPermission(rule.FileSystemRights, bIsExplicit, activePermissions)
+                    strPermissions = InterpretAccessMaskBasicRights(rule.FileSystemRights, bIsExplicit, activePermissions)
                     strApplyTo = GetApplyTo(rule.InheritanceFlags, rule.PropagationFlags, strSubFolderPath)
                     If rule.IsInherited = True Then
                         strIsInherited = YES
@@ -360,7 +360,7 @@ Partial Public Class BuiltinReports
                         ' only entries added by this lookup are turned into rows below.
                         If IsSubGroupMemberAvailable = True Then
                             For intBFb = 0 To dtrMemDetails.Length - 1
-                                getVulnerabilitiesSubGroupMembersDetails(dtrMemDetails(intBFb)(2), dtrMemDetails(intBFb)(3), dtrMemDetails(intBFb)(4))
+                                WriteGroupMembersToList(dtrMemDetails(intBFb)(2), dtrMemDetails(intBFb)(3), dtrMemDetails(intBFb)(4))
                             Next
                         Else
                             strNewMemberName = strUserName
@@ -534,8 +534,8 @@ Partial Public Class BuiltinReports
             End If
 
             ' The root folder is always listed first, even when no subfolders are found.
-            AddRow_strSSubfolderPathColl(strNewSubFolderName, strNewSubFolderName, "", False, False)
-            Add_To_objSSubFolderPathsColl(strServerName, strNewSubFolderName, blnIsTopRootFolders, declareDomain)
+            ShowDetailedProgressTrack(strNewSubFolderName, strNewSubFolderName, "", False, False)
+            GetFolderObjectPermissionsForBrokenInheritance(strServerName, strNewSubFolderName, blnIsTopRootFolders, declareDomain)
             If IncludeFile = True Then
                 ' A shared folder at level 0, outside leaf mode, is walked completely. Otherwise
                 ' the level options decide, in the order Upto, Onlyon, After, Leaf. A folder that
@@ -549,32 +549,32 @@ Partial Public Class BuiltinReports
                             tBoolCancel = True
                             Exit Sub
                         End If
-                        AddRow_strSSubfolderPathColl(strNewSubFolderName, sFolder, "", False, False)
+                        ShowDetailedProgressTrack(strNewSubFolderName, sFolder, "", False, False)
                         ' The root was added to the paths collection before the loop, so it is
                         ' skipped here to avoid a second entry. The row collection above still
                         ' receives it.
                         If Not String.Equals(sFolder, strNewSubFolderName) Then
-                            Add_To_objSSubFolderPathsColl(strServerName, sFolder, blnIsTopRootFolders, declareDomain)
+                            GetFolderObjectPermissionsForBrokenInheritance(strServerName, sFolder, blnIsTopRootFolders, declareDomain)
                         End If
                     Next
                 ElseIf subFolderLevel <> 0 Or IncludeLeaf = True Then
                     If IncludeUpto = True Then
-                        GetSubFoldersAccordingtoSubFolderLevel(strMainFolderName, 0, Subfolders)
+                        ProcessSVFoldersUptoNLevels(strMainFolderName, 0, Subfolders)
                     ElseIf IncludeOnlyon = True Then
-                        GetSubFoldersOnlyon(strMainFolderName, 0, Subfolders)
+                        ProcessSVFoldersOnlyNLevels(strMainFolderName, 0, Subfolders)
                     ElseIf IncludeAfter = True Then
-                        GetSubFoldersAfteron(strMainFolderName, 0, Subfolders)
+                        ProcessSVFolderAfterNLevles(strMainFolderName, 0, Subfolders)
                     ElseIf IncludeLeaf = True Then
-                        GetLastlevelFolderInfo(strMainFolderName, Subfolders)
+                        ProcessSVFolderLeafNLevels(strMainFolderName, Subfolders)
                     End If
                     For Each sFolder In Subfolders
                         If Not String.IsNullOrEmpty(txtCancel.Text.Trim) Then
                             tBoolCancel = True
                             Exit Sub
                         End If
-                        AddRow_strSSubfolderPathColl(strNewSubFolderName, sFolder, "", False, False)
+                        ShowDetailedProgressTrack(strNewSubFolderName, sFolder, "", False, False)
                         If Not String.Equals(sFolder, strNewSubFolderName) Then
-                            Add_To_objSSubFolderPathsColl(strServerName, sFolder, blnIsTopRootFolders, declareDomain)
+                            GetFolderObjectPermissionsForBrokenInheritance(strServerName, sFolder, blnIsTopRootFolders, declareDomain)
                         End If
                     Next
                 End If
@@ -588,30 +588,30 @@ Partial Public Class BuiltinReports
                         End If
                         ' This branch adds two rows per folder, one with the folder name alone and
                         ' one with the full path.
-                        AddRow_strSSubfolderPathColl(strNewSubFolderName, System.IO.Path.GetFileName(sFolder), "", False, False)
-                        AddRow_strSSubfolderPathColl(strNewSubFolderName, sFolder, "", False, False)
+                        ShowDetailedProgressTrack(strNewSubFolderName, System.IO.Path.GetFileName(sFolder), "", False, False)
+                        ShowDetailedProgressTrack(strNewSubFolderName, sFolder, "", False, False)
                         If Not String.Equals(sFolder, strNewSubFolderName) Then
-                            Add_To_objSSubFolderPathsColl(strServerName, sFolder, blnIsTopRootFolders, declareDomain)
+                            GetFolderObjectPermissionsForBrokenInheritance(strServerName, sFolder, blnIsTopRootFolders, declareDomain)
                         End If
                     Next
                 ElseIf subFolderLevel <> 0 Or IncludeLeaf = True Then
                     If IncludeUpto = True Then
-                        GetSubFoldersAccordingtoSubFolderLevel(strMainFolderName, 0, Subfolders)
+                        ProcessSVFoldersUptoNLevels(strMainFolderName, 0, Subfolders)
                     ElseIf IncludeOnlyon = True Then
-                        GetSubFoldersOnlyon(strMainFolderName, 0, Subfolders)
+                        ProcessSVFoldersOnlyNLevels(strMainFolderName, 0, Subfolders)
                     ElseIf IncludeAfter = True Then
-                        GetSubFoldersAfteron(strMainFolderName, 0, Subfolders)
+                        ProcessSVFolderAfterNLevles(strMainFolderName, 0, Subfolders)
                     ElseIf IncludeLeaf = True Then
-                        GetLastlevelFolderInfo(strMainFolderName, Subfolders)
+                        ProcessSVFolderLeafNLevels(strMainFolderName, Subfolders)
                     End If
                     For Each sFolder In Subfolders
                         If txtCancel IsNot Nothing AndAlso Not String.IsNullOrEmpty(txtCancel.Text.Trim) Then
                             tBoolCancel = True
                             Exit Sub
                         End If
-                        AddRow_strSSubfolderPathColl(strNewSubFolderName, sFolder, "", False, False)
+                        ShowDetailedProgressTrack(strNewSubFolderName, sFolder, "", False, False)
                         If Not String.Equals(sFolder, strNewSubFolderName) Then
-                            Add_To_objSSubFolderPathsColl(strServerName, sFolder, blnIsTopRootFolders, declareDomain)
+                            GetFolderObjectPermissionsForBrokenInheritance(strServerName, sFolder, blnIsTopRootFolders, declareDomain)
                         End If
                     Next
                 End If

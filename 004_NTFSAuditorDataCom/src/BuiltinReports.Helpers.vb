@@ -98,7 +98,7 @@ Partial Public Class BuiltinReports
     ''' "\\?\C:\x") in its ordinary form ("\\srv\share\x", "C:\x"). The callers shorten it for
     ''' Access afterwards when blnTrimPath is set.
     ''' </summary>
-    Private Sub GetLocationPath(ByVal strPath As String, ByRef strLocationPath As String, ByVal blnTrimPath As Boolean)
+    Private Sub GetLocationPath(ByVal strPath As String, ByRef strLocationPath As String, Optional ByVal blnTrimPath As Boolean = False)
         strLocationPath = IIf(strPath Is Nothing, String.Empty, strPath)
         If strLocationPath.StartsWith("\\?\UNC\", StringComparison.OrdinalIgnoreCase) Then
             strLocationPath = "\\" & strLocationPath.Substring(8)
@@ -1466,6 +1466,24 @@ Partial Public Class BuiltinReports
             GetObjectNameToWhichACLApplies(objRule, strApplyTo)
             InsertAuditEntry(strAccount, strFolderName, strFolderPathName, strDirectoryPath, strServerName, InterpretAccessMask(objRule.FileSystemRights), objRule.AccessControlType.ToString(), strApplyTo, IIf(objRule.IsInherited, YES, NO), TYPE_FOLDER)
         Next
+    End Sub
+
+    ''' <summary>The domain part of "DOMAIN\name" ("" for a bare name).</summary>
+    Private Sub RetriveAccountDomainNameFromAccountName(ByVal strAccountName As String, ByRef strDomainName As String)
+        Dim arrParts As String() = strAccountName.Replace("/", "\").Split("\"c)
+        strDomainName = IIf(arrParts.Length > 1, arrParts(0), String.Empty)
+    End Sub
+
+    ''' <summary>A folder's access rules as text, one "account: access rights" line each.</summary>
+    Private Sub GetFolderACLAndGetFolderPermissions(ByVal objSecurity As System.Security.AccessControl.FileSystemSecurity, ByVal strServerName As String, ByRef strAclText As String)
+        Dim sbText As New System.Text.StringBuilder
+        For Each objRule As System.Security.AccessControl.FileSystemAccessRule In objSecurity.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
+            Dim strAccount As String = objRule.IdentityReference.Value
+            Dim strAccountType As String = String.Empty
+            TranslateAccountSid(CType(objRule.IdentityReference, System.Security.Principal.SecurityIdentifier), strServerName, strAccount, strAccountType)
+            sbText.Append(strAccount).Append(": ").Append(objRule.AccessControlType.ToString()).Append(" ").Append(InterpretAccessMask(objRule.FileSystemRights)).Append(vbCrLf)
+        Next
+        strAclText = sbText.ToString()
     End Sub
 
 End Class
