@@ -108,4 +108,16 @@ Public Class AuditorTests
         Assert.False(objReports.IsListMatchesExactly(New List(Of String) From {"Read"}, New List(Of String) From {"Read", "Write"}, blnExtra, New List(Of String)))
     End Sub
 
+    <Fact>
+    Public Sub VulnerabilityRowsNameWhereARuleApplies()
+        Dim objReports As New NTFSAuditorDataCom.BuiltinReports()
+        Dim strFolder As String = Path.Combine(Path.GetTempPath(), "sv-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(strFolder)
+
+        Assert.Equal("This folder only", objReports.GetApplyTo(0, 0, strFolder))
+        Assert.Equal("This file only", objReports.GetApplyTo(0, 0, Path.Combine(strFolder, "gone")))
+        Assert.Equal("Subfolders and files only", objReports.GetApplyTo(3, 2, strFolder))
+        Assert.Equal("This folder and subfolders", objReports.GetApplyTo(1, 1, strFolder))
+    End Sub
+
 End Class
