@@ -198,7 +198,7 @@ Partial Public Class BuiltinReports
                 ' This cast holds only because GetAccessRules above asks for SecurityIdentifier;
                 ' requesting NTAccount there would make it throw.
                 TranslateAccountSid(CType(access.IdentityReference, System.Security.Principal.SecurityIdentifier), pstrServerName, strAccount, strAccountType, "")
-                strFullAccess = ix(access.FileSystemRights)
+                strFullAccess = InterpretAccessMask(access.FileSystemRights)
                 fsValue = strFullAccess
                 If access.AccessControlType = AccessControlType.Allow Then
                     If strAccountType = "Alias" Or strAccountType = "Group" Then
@@ -661,7 +661,7 @@ Partial Public Class BuiltinReports
             ' not reported twice. The match is ordinal and case-sensitive, so the root under
             ' different casing would be processed again.
             ShowDetailedProgressTrack(ep, ep, String.Empty, False, False)
-            nx(strServerName, ep, blnHideIdenticalPermissions, strDomainName)
+            nv(strServerName, ep, blnHideIdenticalPermissions, strDomainName)
 
             If IncludeFile Then
                 ' blnFolderLevel with level 0 and IncludeLeaf off takes only the root level. A
@@ -684,7 +684,7 @@ Partial Public Class BuiltinReports
                         End If
                         ShowDetailedProgressTrack(ep, strFilePath, String.Empty, False, False)
                         If Not String.Equals(strFilePath, ep) Then
-                            nx(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
+                            nv(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
                         End If
 
 
@@ -712,7 +712,7 @@ Partial Public Class BuiltinReports
                             End If
                             ShowDetailedProgressTrack(ep, strFilePath, String.Empty, False, False)
                             If Not String.Equals(strFilePath, ep) Then
-                                nx(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
+                                nv(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
                             End If
                         Next
 
@@ -731,7 +731,7 @@ Partial Public Class BuiltinReports
                         End If
                         ShowDetailedProgressTrack(ep, strFilePath, String.Empty, False, False)
                         If Not String.Equals(strFilePath, ep) Then
-                            nx(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
+                            nv(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
                         End If
 
                     Next
@@ -761,7 +761,7 @@ Partial Public Class BuiltinReports
                         For Each strFilePath As String In lstFilesCollection
                             ShowDetailedProgressTrack(ep, strFilePath, String.Empty, False, False)
                             If Not String.Equals(strFilePath, ep) Then
-                                nx(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
+                                nv(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
                             End If
                         Next
 

@@ -1486,4 +1486,39 @@ Partial Public Class BuiltinReports
         strAclText = sbText.ToString()
     End Sub
 
+    ''' <summary>
+    ''' The nested-group vulnerability rows of a folder: each user on its rules that also gets
+    ''' rights through a group (or Everyone/Authenticated Users) on them, with the effective
+    ''' rights that result and the groups they came through.
+    ''' </summary>
+    Private Sub oe(ByVal dictUsers As Dictionary(Of String, String), ByVal dictUserPermissions As Dictionary(Of String, String), ByVal dictGroups As Dictionary(Of String, String), ByVal dictGroupPermissions As Dictionary(Of String, String), ByVal dictBuiltins As Dictionary(Of String, String), ByVal dictUserPermissionsNI As Dictionary(Of String, String), ByVal strShareName As String, ByVal strServer As String, ByVal strFolderPath As String, ByVal strServerName As String, ByVal strPath As String, ByVal dictExpandingGroups As Dictionary(Of String, String), ByVal strDomainName As String)
+        For Each strUserSid As String In dictUsers.Keys
+            Dim lstVia As New List(Of String)
+            For Each strGroupSid As String In dictGroups.Keys.Concat(dictBuiltins.Keys)
+                Dim strGroupName As String = strGroupSid
+                If strGroupSid = "S-1-1-0" OrElse (strGroupSid = "S-1-5-11" AndAlso Not IsGuestAccount(strUserSid)) OrElse IsUserMemberOfGroup(strUserSid, strGroupSid, Nothing, strGroupName) Then
+                    MergeGroupPermissionToUser(strGroupSid, strUserSid, dictGroupPermissions, dictUserPermissions)
+                    lstVia.Add(INHERITEDFRO & " " & strGroupName)
+                End If
+            Next
+            If lstVia.Count = 0 Then Continue For
+            Dim strAllow As String = Nothing, strDeny As String = Nothing, strAllowNI As String = Nothing, strDenyNI As String = Nothing
+            Dim strFirstPass As String = String.Empty, strEffective As String = String.Empty
+            dictUserPermissions.TryGetValue(strUserSid & ALLOW, strAllow)
+            dictUserPermissions.TryGetValue(strUserSid & DENY, strDeny)
+            dictUserPermissions.TryGetValue(strUserSid & ALLOW & "NI", strAllowNI)
+            dictUserPermissions.TryGetValue(strUserSid & DENY & "NI", strDenyNI)
+            ComputeEffectivePermissions(strAllow, strDeny, strFirstPass)
+            ComputeEffectivePermissions(strAllowNI & strFirstPass, strDenyNI, strEffective)
+            Dim strAccount As String = strUserSid
+            Dim strAccountType As String = String.Empty
+            Try
+                TranslateAccountSid(New System.Security.Principal.SecurityIdentifier(strUserSid), strServerName, strAccount, strAccountType)
+            Catch ex As Exception
+                WriteToLog(Err.Number, ex.Message, "Built-in Reports", "oe")
+            End Try
+            StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, strServerName, strShareName, strFolderPath, strPath, strAccount, Replace(strEffective, PERM_SEPERATOR, " " & vbCrLf), String.Empty, String.Empty, strAccountType, ALLOW_ONLY, String.Join(vbCrLf, lstVia), String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, False, String.Empty)
+        Next
+    End Sub
+
 End Class
