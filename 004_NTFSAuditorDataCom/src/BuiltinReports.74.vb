@@ -78,22 +78,22 @@ Partial Public Class BuiltinReports
             permissions.TryGetValue(accountSid + "$AllowNI", allowNIPermissions)
             permissions.TryGetValue(accountSid + "$DenyNI", denyNIPermissions)
 
-            allowPermissions = MkTdbZ(allowPermissions)
-            denyPermissions = MkTdbZ(denyPermissions)
-            allowNIPermissions = MkTdbZ(allowNIPermissions)
-            denyNIPermissions = MkTdbZ(denyNIPermissions)
+            allowPermissions = RemoveDuplicatePermissions(allowPermissions)
+            denyPermissions = RemoveDuplicatePermissions(denyPermissions)
+            allowNIPermissions = RemoveDuplicatePermissions(allowNIPermissions)
+            denyNIPermissions = RemoveDuplicatePermissions(denyNIPermissions)
 
-            AZUR7(allowPermissions, denyPermissions, effectivePermissions)
+            ComputeEffectivePermissions(allowPermissions, denyPermissions, effectivePermissions)
 
             allowNIPermissions = allowNIPermissions + effectivePermissions
 
-            AZUR7(allowNIPermissions, denyNIPermissions, combinedPermissions)
+            ComputeEffectivePermissions(allowNIPermissions, denyNIPermissions, combinedPermissions)
 
-            combinedPermissions = MkTdbZ(combinedPermissions)
+            combinedPermissions = RemoveDuplicatePermissions(combinedPermissions)
 
             effectivePermissions = ""
             effectivePermissions = effectivePermissions + combinedPermissions
-            effectivePermissions = MkTdbZ(effectivePermissions)
+            effectivePermissions = RemoveDuplicatePermissions(effectivePermissions)
             Dim permissionText As System.Text.StringBuilder
             Dim index As Integer
 
@@ -108,7 +108,7 @@ Partial Public Class BuiltinReports
             accountType = String.Empty
             serverName = String.Empty
 
-            Me.iw(securityIdentifier, AssignedServerName, accountName, accountType, "")
+            Me.TranslateAccountSid(securityIdentifier, AssignedServerName, accountName, accountType, "")
 
             If accountType = "User" Then
 
@@ -236,10 +236,10 @@ Partial Public Class BuiltinReports
 
             End If
 
-            effectivePermissions = MkTdbZ(effectivePermissions)
+            effectivePermissions = RemoveDuplicatePermissions(effectivePermissions)
 
             permissionList = Split(effectivePermissions, "#")
-            If uqT7lZ(permissionList) = False Then
+            If IsFullControlPermission(permissionList) = False Then
                 For index = 0 To permissionList.Length - 1
                     If String.IsNullOrEmpty(permissionList(index)) = False Then
                         If String.IsNullOrEmpty(permissionText.ToString()) = False Then
@@ -257,11 +257,11 @@ Partial Public Class BuiltinReports
             If String.Equals(accountName, UNKNOWN_ACCOUNT, StringComparison.InvariantCultureIgnoreCase) Then
                 accountStatusText = accountName
             End If
-            If jc(permissionList) = True Then
+            If IsArrayEmpty(permissionList) = True Then
             End If
-            ' When uqT7lZ holds for the list, the row stores "Full control" instead of the
+            ' When IsFullControlPermission holds for the list, the row stores "Full control" instead of the
             ' individual rights.
-            If uqT7lZ(permissionList) Then
+            If IsFullControlPermission(permissionList) Then
 
                 ' accountStatusText is passed as the optional accountType argument, so it lands in
                 ' the "Account Type" column.
@@ -296,9 +296,9 @@ Partial Public Class BuiltinReports
         Try
             ' Only the MS Access backend writes the row here. Other backends go through oh, which
             ' receives the untrimmed folderPath.
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DatabaseAs.MSAccess Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GetLocationPath(folderPath, storedPath, trimPath)
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DatabaseAs.MSAccess Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If trimPath = True Then
                         ' Paths longer than 240 characters are shortened only for Access, and only
                         ' when trimPath is True.

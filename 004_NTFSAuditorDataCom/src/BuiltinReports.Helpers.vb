@@ -1521,4 +1521,9 @@ Partial Public Class BuiltinReports
         Next
     End Sub
 
+    ''' <summary>[Of]'s SQL Server write (StoreEffectivePermissionForUserSQL on its own connection).</summary>
+    Private Function oh(ByVal tableName As String, ByVal hostName As String, ByVal shareName As String, ByVal folderName As String, ByVal folderPath As String, ByVal accountName As String, ByVal permissions As String, ByVal extraValue1 As String, ByVal extraValue2 As String, ByVal accountType As String, ByVal permissionType As String, ByVal members As String, ByVal memberType As String, ByVal subGroupMembers As String, ByVal trimPath As Boolean, ByVal objectType As String) As Boolean
+        Return StoreEffectivePermissionForUserSQL(tableName, hostName, shareName, folderName, folderPath, accountName, permissions, extraValue1, extraValue2, accountType, permissionType, members, memberType, subGroupMembers, trimPath)
+    End Function
+
 End Class
