@@ -70,13 +70,13 @@ Partial Public Class BuiltinReports
             End If
             ' strSingleAccRights is computed once per folder, before the loop, and is passed
             ' unchanged to every row stored below.
-            FindSystemAccounts(strPath, strSingleAccRights)
+            jo(strPath, strSingleAccRights)
             'Get the access control list
             acl = objFileSecurity.GetAccessRules(True, False, GetType(System.Security.Principal.SecurityIdentifier))
 
             ' Only the last path segment is kept. For example, a value ending in \Finance becomes
             ' Finance.
-            strGroupPath = GetShareFolderNameFromUNCPath(mShareDirectory)
+            strGroupPath = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strGroupPath = IO.Path.GetFileName(strGroupPath)
 
             'Process for each record in the access control list
@@ -84,11 +84,11 @@ Partial Public Class BuiltinReports
                 ' The cast holds because the rules were requested with SecurityIdentifier as the
                 ' identity type. strAccResolvedFrom and Group are the outputs used by everything
                 ' below.
-                ResolveSID(CType(ace.IdentityReference, System.Security.Principal.SecurityIdentifier), strServerNameNew, strAccResolvedFrom, Group, "")
+                TranslateAccountSid(CType(ace.IdentityReference, System.Security.Principal.SecurityIdentifier), strServerNameNew, strAccResolvedFrom, Group, "")
                 ' Reset before each call. When it comes back True, the rights are taken from
                 ' strInheritAccess rather than strAccRights.
                 blnIsEveryoneGroup = False
-                strAccRights = GetNTFSAccessRightEx(ace.FileSystemRights, blnIsEveryoneGroup, strInheritAccess)
+                strAccRights = InterpretAccessMaskBasicRights(ace.FileSystemRights, blnIsEveryoneGroup, strInheritAccess)
                 strApplyTo = GetApplyTo(ace.InheritanceFlags, ace.PropagationFlags, strPath)
 
                 If ace.IsInherited = True Then
@@ -132,7 +132,7 @@ Partial Public Class BuiltinReports
                     ' plain "User".
                     If Not String.IsNullOrEmpty(AssignedDomainController) Then
 
-                        GetTrusteeName(strAccResolvedFrom, strTrusteeName)
+                        GetSamAccountNameFromName(strAccResolvedFrom, strTrusteeName)
 
                         If Not String.IsNullOrEmpty(strTrusteeName) Then
 
@@ -215,7 +215,7 @@ Partial Public Class BuiltinReports
                             ' Cached member rows are passed back through StoreMemberDetails
                             ' instead of querying the directory again.
                             For j As Integer = 0 To drFilter.Length - 1
-                                StoreMemberDetails(drFilter(j).Item(2), drFilter(j).Item(3), drFilter(j).Item(4))
+                                WriteGroupMembersToList(drFilter(j).Item(2), drFilter(j).Item(3), drFilter(j).Item(4))
                             Next
                         Else
                             norUMZ = strAccResolvedFrom
@@ -362,15 +362,15 @@ Partial Public Class BuiltinReports
         Dim strFullPath As String = String.Empty
 
         Try
-            If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.DatabaseType.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 'Get the full path
-                GetTrimmedFullPath(strPath, strFullPath, blnIsProtected)
+                GetLocationPath(strPath, strFullPath, blnIsProtected)
                 ' When the current Access file fails the size check, the row goes to the database
                 ' returned by SwapDatabase instead.
                 If Not IsValidFileSize(CurrentPath(DatabaseName)) Then
                     DatabaseName = SwapDatabase(DatabaseName)
                 End If
-                If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.DatabaseType.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Only protected paths longer than 240 characters are shortened, and only for
                     ' the Access backend.
                     If blnIsProtected = True AndAlso strFullPath.Length > 240 Then
@@ -390,9 +390,9 @@ Partial Public Class BuiltinReports
                         objRecordset("Sub-Folders") = strSubFolders
                         objRecordset("Folder Path") = strFullPath
                         objRecordset("Owner") = strFileServer
-                        ' The Share Path column takes the shared field mShareDirectory, not a
+                        ' The Share Path column takes the shared field strShareUNCPath, not a
                         ' parameter. strShareDirectory goes to Share Name.
-                        objRecordset("Share Path") = mShareDirectory
+                        objRecordset("Share Path") = strShareUNCPath
                         objRecordset("Full Path") = strPath
 
                         If Err.Number <> 0 Then
@@ -437,7 +437,7 @@ Partial Public Class BuiltinReports
             ' Cleared so that the check after the insert reflects only this call.
             Err.Number = 0
             'Get the full path
-            GetTrimmedFullPath(strPath, strFullPath, blnIsProtected)
+            GetLocationPath(strPath, strFullPath, blnIsProtected)
             strQuery = "SELECT * FROM [" & ADConnectionManager.GetSQLDBName & "].dbo." & strRecordSetName & " Where 1=2"
 
             If OpenSQLConnection(objSQLConnection, ADConnectionManager.GetSQLDBName) = True Then
@@ -453,7 +453,7 @@ Partial Public Class BuiltinReports
                 objSQLCommand.Parameters.AddWithValue("@SubFolders", If(CObj(strSubFolders), DBNull.Value))
                 objSQLCommand.Parameters.AddWithValue("@FolderPath", If(CObj(strFullPath), DBNull.Value))
                 objSQLCommand.Parameters.AddWithValue("@Owner", If(CObj(strFileServer), DBNull.Value))
-                objSQLCommand.Parameters.AddWithValue("@SharePath", If(CObj(mShareDirectory), DBNull.Value))
+                objSQLCommand.Parameters.AddWithValue("@SharePath", If(CObj(strShareUNCPath), DBNull.Value))
                 objSQLCommand.Parameters.AddWithValue("@FullPath", If(CObj(strPath), DBNull.Value))
                 objSQLCommand.ExecuteNonQuery()
 

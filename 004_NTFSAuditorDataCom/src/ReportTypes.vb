@@ -228,6 +228,14 @@ Namespace ADDeclarations
     End Enum
 End Namespace
 
+''' <summary>An account to reach a domain with, as the domain-controller lookups hand it back.</summary>
+Namespace Global.NTFSAuditorCommon.Impersonation
+    Public Class Credential
+        Public Property UserName As String
+        Public Property Password As String
+    End Class
+End Namespace
+
 Friend Class ReportSyncObject
 End Class
 
