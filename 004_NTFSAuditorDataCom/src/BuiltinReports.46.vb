@@ -14,11 +14,11 @@ Partial Public Class BuiltinReports
         Dim strFolderPath As String = String.Empty
         Try
 
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DBType.ACCESS Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 ' The Folder Path column is filled from strFolderPath, not directly from
                 ' folderPath.
-                Call CreateTrimmedPath(folderPath, strFolderPath, trimPath)
+                Call GetLocationPath(folderPath, strFolderPath, trimPath)
                 ' The database is swapped before the connection is opened, so the new row is
                 ' written to the file that CurrentPath(DatabaseName) names after the swap.
                 If IsValidFileSize(CurrentPath(DatabaseName)) = False Then
@@ -26,7 +26,7 @@ Partial Public Class BuiltinReports
 
                 End If
 
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DBType.ACCESS Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Paths are shortened only when trimPath is set and the path is longer than
                     ' 240 characters.
                     If trimPath Then If strFolderPath.Length > 240 Then If strFolderPath.Length > 240 Then strFolderPath = CreateTrimmedPath(strFolderPath)
@@ -40,7 +40,7 @@ Partial Public Class BuiltinReports
                     ' into memory.
                     strquery = "SELECT * FROM " & tableName & " Where 1=2"
 
-                    If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordSet(RecordSet, strquery, Conn, NTFSSecurityManagementSuiteCommon.mGlob.CursorTypeEnum.DefaultCursor, NTFSSecurityManagementSuiteCommon.mGlob.LockTypeEnum.Optimistic, NTFSSecurityManagementSuiteCommon.mGlob.CursorLocationEnum.UseClient) Then
+                    If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordSet(RecordSet, strquery, Conn, NTFSSecurityManagementSuiteCommon.mGlob.CursorTypeEnum.adOpenForwardOnly, NTFSSecurityManagementSuiteCommon.mGlob.LockTypeEnum.adLockOptimistic, NTFSSecurityManagementSuiteCommon.mGlob.CursorLocationEnum.adUseClient) Then
                         RecordSet.AddNew()
 
                         ' Column names contain spaces and must match the table's column names.
@@ -94,7 +94,7 @@ Partial Public Class BuiltinReports
         Try
             Dim lsql As String
             Err.Number = 0
-            Call CreateTrimmedPath(folderPath, strFolderPath, trimPath)
+            Call GetLocationPath(folderPath, strFolderPath, trimPath)
 
 
             strsql = "SELECT * FROM [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName & "].dbo." & tableName & " Where 1=2"
@@ -149,8 +149,8 @@ Partial Public Class BuiltinReports
 
         Try
 
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DBType.ACCESS Then
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DBType.ACCESS Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     If trimPath Then If strFolderPath.Length > 240 Then strFolderPath = CreateTrimmedPath(strFolderPath)
 
@@ -160,7 +160,7 @@ Partial Public Class BuiltinReports
                 If NTFSSecurityManagementSuiteCommon.mGlob.OpenConnection(Conn, CurrentPath(DatabaseName)) Then
 
                     strquery = "SELECT * FROM " & tableName & " Where 1=2"
-                    If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordSet(RecordSet, strquery, Conn, NTFSSecurityManagementSuiteCommon.mGlob.CursorTypeEnum.DefaultCursor, NTFSSecurityManagementSuiteCommon.mGlob.LockTypeEnum.Optimistic, NTFSSecurityManagementSuiteCommon.mGlob.CursorLocationEnum.UseClient) Then
+                    If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordSet(RecordSet, strquery, Conn, NTFSSecurityManagementSuiteCommon.mGlob.CursorTypeEnum.adOpenForwardOnly, NTFSSecurityManagementSuiteCommon.mGlob.LockTypeEnum.adLockOptimistic, NTFSSecurityManagementSuiteCommon.mGlob.CursorLocationEnum.adUseClient) Then
 
                         RecordSet.AddNew()
 
@@ -274,8 +274,8 @@ Partial Public Class BuiltinReports
 
         Try
 
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DBType.ACCESS Then
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DBType.ACCESS Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     If trimPath Then If strFolderPath.Length > 240 Then strFolderPath = CreateTrimmedPath(strFolderPath)
 
@@ -285,7 +285,7 @@ Partial Public Class BuiltinReports
                     strquery = "SELECT * FROM " & tableName & " Where 1=2"
                     ' Optimistic locking with a client-side cursor: fields are buffered locally
                     ' and sent only when Update runs.
-                    If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordSet(RecordSet, strquery, Conn, NTFSSecurityManagementSuiteCommon.mGlob.CursorTypeEnum.DefaultCursor, NTFSSecurityManagementSuiteCommon.mGlob.LockTypeEnum.Optimistic, NTFSSecurityManagementSuiteCommon.mGlob.CursorLocationEnum.UseClient) Then
+                    If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordSet(RecordSet, strquery, Conn, NTFSSecurityManagementSuiteCommon.mGlob.CursorTypeEnum.adOpenForwardOnly, NTFSSecurityManagementSuiteCommon.mGlob.LockTypeEnum.adLockOptimistic, NTFSSecurityManagementSuiteCommon.mGlob.CursorLocationEnum.adUseClient) Then
 
                         RecordSet.AddNew()
 
