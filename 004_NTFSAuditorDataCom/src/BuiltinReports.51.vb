@@ -59,7 +59,7 @@ Partial Public Class BuiltinReports
                     ' SID form the constructor throws and the catch below ends the loop.
                     SIDMapSidToPrincipal = New SecurityIdentifier(PrincipaDomainAccountName)
                     Dim strDomainName As String = ""
-                    GetNTAccountFromSID(SIDMapSidToPrincipal, strServerName, strPrincipalname, strPrincipaltype, strDomainName)
+                    TranslateAccountSid(SIDMapSidToPrincipal, strServerName, strPrincipalname, strPrincipaltype, strDomainName)
                     ' A name equal to "Unknown Account" is logged but processing continues;
                     ' whether it is searched depends on the comparison below.
                     If String.Equals(strPrincipalname, UNKNOWN_ACCOUNT, StringComparison.InvariantCultureIgnoreCase) Then
@@ -87,7 +87,7 @@ Partial Public Class BuiltinReports
                                 If AdvancedPermissions.Count > 0 Then
                                     SearchAuditEntriesForPrincipalPermissions(UserBasicPermDict, UserAdvancedPermDict, AuditReportInfoSelection.IsSuccess, AuditReportInfoSelection.IsFailure, PrincipaDomainAccountName, strPrincipalname, Ace, strPrincipaltype, strFoldername, strShareFolderName, strServerName, ObjectType, AuditReportInfoSelection.IsAll)
                                 Else
-                                    SearchAuditEntriesForPrincipalAllPermissions(UserBasicPermDict, UserAdvancedPermDict, AuditReportInfoSelection.IsSuccess, AuditReportInfoSelection.IsFailure, PrincipaDomainAccountName, strPrincipalname, Ace, strPrincipaltype, strFoldername, strShareFolderName, strServerName, ObjectType, AuditReportInfoSelection.IsAll)
+                                    SearchAuditEntriesForPrincipalPermissions(UserBasicPermDict, UserAdvancedPermDict, AuditReportInfoSelection.IsSuccess, AuditReportInfoSelection.IsFailure, PrincipaDomainAccountName, strPrincipalname, Ace, strPrincipaltype, strFoldername, strShareFolderName, strServerName, ObjectType, AuditReportInfoSelection.IsAll)
                                 End If
                             End If
                         Case "Group", "Alias"
@@ -95,7 +95,7 @@ Partial Public Class BuiltinReports
                                 If AdvancedPermissions.Count > 0 Then
                                     SearchAuditEntriesForPrincipalPermissions(GroupBasicPermDict, GroupAdvancedPermDict, AuditReportInfoSelection.IsSuccess, AuditReportInfoSelection.IsFailure, PrincipaDomainAccountName, strPrincipalname, Ace, strPrincipaltype, strFoldername, strShareFolderName, strServerName, ObjectType, AuditReportInfoSelection.IsAll)
                                 Else
-                                    SearchAuditEntriesForPrincipalAllPermissions(GroupBasicPermDict, GroupAdvancedPermDict, AuditReportInfoSelection.IsSuccess, AuditReportInfoSelection.IsFailure, PrincipaDomainAccountName, strPrincipalname, Ace, strPrincipaltype, strFoldername, strShareFolderName, strServerName, ObjectType, AuditReportInfoSelection.IsAll)
+                                    SearchAuditEntriesForPrincipalPermissions(GroupBasicPermDict, GroupAdvancedPermDict, AuditReportInfoSelection.IsSuccess, AuditReportInfoSelection.IsFailure, PrincipaDomainAccountName, strPrincipalname, Ace, strPrincipaltype, strFoldername, strShareFolderName, strServerName, ObjectType, AuditReportInfoSelection.IsAll)
                                 End If
                             End If
                         Case "Well Known Sid"
@@ -103,7 +103,7 @@ Partial Public Class BuiltinReports
                                 If AdvancedPermissions.Count > 0 Then
                                     SearchAuditEntriesForPrincipalPermissions(WellKnownBasicPermDict, WellKnownAdvancedPermDict, AuditReportInfoSelection.IsSuccess, AuditReportInfoSelection.IsFailure, PrincipaDomainAccountName, strPrincipalname, Ace, strPrincipaltype, strFoldername, strShareFolderName, strServerName, ObjectType, AuditReportInfoSelection.IsAll)
                                 Else
-                                    SearchAuditEntriesForPrincipalAllPermissions(WellKnownBasicPermDict, WellKnownAdvancedPermDict, AuditReportInfoSelection.IsSuccess, AuditReportInfoSelection.IsFailure, PrincipaDomainAccountName, strPrincipalname, Ace, strPrincipaltype, strFoldername, strShareFolderName, strServerName, ObjectType, AuditReportInfoSelection.IsAll)
+                                    SearchAuditEntriesForPrincipalPermissions(WellKnownBasicPermDict, WellKnownAdvancedPermDict, AuditReportInfoSelection.IsSuccess, AuditReportInfoSelection.IsFailure, PrincipaDomainAccountName, strPrincipalname, Ace, strPrincipaltype, strFoldername, strShareFolderName, strServerName, ObjectType, AuditReportInfoSelection.IsAll)
                                 End If
                             End If
                     End Select
@@ -395,7 +395,7 @@ Partial Public Class BuiltinReports
                                     ' the flag set below stops the fallback from writing a
                                     ' second one.
                                     If PresentBaseInheritedPermissions.Count > 0 Or BaseNonInheritedPermsList.Count > 0 Then
-                                        WriteAuditData(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.SUCCESS_ONLY, BuiltinReports.YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                                        StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.SUCCESS_ONLY, BuiltinReports.YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                                         blnInheritedWritten = True
                                     End If
                                 End If
@@ -409,7 +409,7 @@ Partial Public Class BuiltinReports
                     If blnAll Or blnAllInherited Then
                         If PresentBaseInheritedPermissions.Count > 0 Then
                             If Not blnInheritedWritten Then
-                                WriteAuditData(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.SUCCESS_ONLY, BuiltinReports.YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                                StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.SUCCESS_ONLY, BuiltinReports.YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                             End If
                         End If
                     End If
@@ -427,7 +427,7 @@ Partial Public Class BuiltinReports
                                     ' Same rule for the not-inherited side, using the basic
                                     ' matches from the NI key.
                                     If PresentBaseNotInheritedPermissions.Count > 0 Or BaseNonInheritedPermsList.Count > 0 Then
-                                        WriteAuditData(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.SUCCESS_ONLY, BuiltinReports.NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                                        StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.SUCCESS_ONLY, BuiltinReports.NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                                         blnNotInheritedWritten = True
                                     End If
                                 End If
@@ -437,7 +437,7 @@ Partial Public Class BuiltinReports
                     If blnAll Or blnAllNotInherited Then
                         If PresentBaseNotInheritedPermissions.Count > 0 Then
                             If Not blnNotInheritedWritten Then
-                                WriteAuditData(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.SUCCESS_ONLY, BuiltinReports.NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                                StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.SUCCESS_ONLY, BuiltinReports.NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                             End If
                         End If
                     End If
@@ -451,7 +451,7 @@ Partial Public Class BuiltinReports
                                 SearchForEqualityPermissions(AdvancedPermissions, strCurrentSID, strcurrentacevalue, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues)
                                 If blnAll Or blnAllInherited Then
                                     If PresentBaseInheritedPermissions.Count > 0 Or BaseNonInheritedPermsList.Count > 0 Then
-                                        WriteAuditData(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                                        StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                                         blnInheritedWritten = True
                                     End If
                                 End If
@@ -461,7 +461,7 @@ Partial Public Class BuiltinReports
                     If blnAll Or blnAllInherited Then
                         If PresentBaseInheritedPermissions.Count > 0 Then
                             If Not blnInheritedWritten Then
-                                WriteAuditData(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                                StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                             End If
                         End If
                     End If
@@ -475,7 +475,7 @@ Partial Public Class BuiltinReports
                                 SearchForEqualityPermissions(AdvancedPermissions, strCurrentSID, strcurrentacevalue, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues)
                                 If blnAll Or blnAllNotInherited Then
                                     If PresentBaseNotInheritedPermissions.Count > 0 Or BaseNonInheritedPermsList.Count > 0 Then
-                                        WriteAuditData(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                                        StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                                         blnNotInheritedWritten = True
                                     End If
                                 End If
@@ -485,7 +485,7 @@ Partial Public Class BuiltinReports
                     If blnAll Or blnAllNotInherited Then
                         If PresentBaseNotInheritedPermissions.Count > 0 Then
                             If Not blnNotInheritedWritten Then
-                                WriteAuditData(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                                StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                             End If
                         End If
                     End If
@@ -498,7 +498,7 @@ Partial Public Class BuiltinReports
                                 SearchForEqualityPermissions(AdvancedPermissions, strCurrentSID, strcurrentacevalue, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues)
                                 If blnAll Or blnAllInherited Then
                                     If PresentBaseInheritedPermissions.Count > 0 Or BaseNonInheritedPermsList.Count > 0 Then
-                                        WriteAuditData(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.ALL_ONLY, BuiltinReports.YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                                        StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.ALL_ONLY, BuiltinReports.YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                                         blnInheritedWritten = True
                                     End If
                                 End If
@@ -508,7 +508,7 @@ Partial Public Class BuiltinReports
                     If blnAll Or blnAllInherited Then
                         If PresentBaseInheritedPermissions.Count > 0 Then
                             If Not blnInheritedWritten Then
-                                WriteAuditData(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.ALL_ONLY, BuiltinReports.YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                                StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.ALL_ONLY, BuiltinReports.YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                             End If
                         End If
                     End If
@@ -522,7 +522,7 @@ Partial Public Class BuiltinReports
                                 SearchForEqualityPermissions(AdvancedPermissions, strCurrentSID, strcurrentacevalue, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues)
                                 If blnAll Or blnAllNotInherited Then
                                     If PresentBaseNotInheritedPermissions.Count > 0 Or BaseNonInheritedPermsList.Count > 0 Then
-                                        WriteAuditData(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.ALL_ONLY, BuiltinReports.NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                                        StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.ALL_ONLY, BuiltinReports.NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                                         blnNotInheritedWritten = True
                                     End If
                                 End If
@@ -532,7 +532,7 @@ Partial Public Class BuiltinReports
                     If blnAll Or blnAllNotInherited Then
                         If PresentBaseNotInheritedPermissions.Count > 0 Then
                             If Not blnNotInheritedWritten Then
-                                WriteAuditData(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.ALL_ONLY, BuiltinReports.NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                                StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, BaseNonInheritedPermsList, BaseInheritedPermissionsListAliasValues, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.ALL_ONLY, BuiltinReports.NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                             End If
                         End If
                     End If

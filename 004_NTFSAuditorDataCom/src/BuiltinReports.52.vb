@@ -335,7 +335,7 @@ Partial Public Class BuiltinReports
                                     ' least one advanced match, so an entry with advanced rights
                                     ' only still appears.
                                     If PresentBaseInheritedPermissions.Count > 0 Or CurrentAdvancedPerms.Count > 0 Then
-                                        printAllowedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, CurrentAdvancedPerms, _
+                                        StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, CurrentAdvancedPerms, _
                                                                 DifferenceOfPerms, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions,
                                                                 strCurrentSID, SUCCESS_ONLY, YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                                         ' Set so the fallback below does not write the same
@@ -355,7 +355,7 @@ Partial Public Class BuiltinReports
                         If PresentBaseInheritedPermissions.Count > 0 Then
                             If PrintedInheritedDeny = False Then
                                 If PrintedInheritedDeny = False Then
-                                    printAllowedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, CurrentAdvancedPerms, _
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, CurrentAdvancedPerms, _
                                                             DifferenceOfPerms, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions,
                                                             strCurrentSID, SUCCESS_ONLY, YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                                 End If
@@ -379,7 +379,7 @@ Partial Public Class BuiltinReports
                                 SearchForEqualityPermissions(AdvancedPermissions, strCurrentSID, ExplicitDenyPerm, CurrentAdvancedPerms, DifferenceOfPerms)
                                 If isinheritedMode = True Or isExplicitMode = True Then
                                     If PresentBaseNotInheritedPermissions.Count > 0 Or CurrentAdvancedPerms.Count > 0 Then
-                                        printAllowedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, CurrentAdvancedPerms, _
+                                        StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, CurrentAdvancedPerms, _
                                                                DifferenceOfPerms, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions,
                                                                strCurrentSID, SUCCESS_ONLY, NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                                         ' Prevents the explicit fallback below from writing a
@@ -395,7 +395,7 @@ Partial Public Class BuiltinReports
                     If isinheritedMode = True Or isExplicitMode = True Then
                         If PresentBaseNotInheritedPermissions.Count > 0 Then
                             If PrintedNotInheritedDeny = False Then
-                                printAllowedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, CurrentAdvancedPerms, _
+                                StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, CurrentAdvancedPerms, _
                                                             DifferenceOfPerms, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions,
                                                             strCurrentSID, SUCCESS_ONLY, NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                             End If
@@ -413,7 +413,7 @@ Partial Public Class BuiltinReports
                                 SearchForEqualityPermissions(AdvancedPermissions, strCurrentSID, ExplicitDenyPerm, CurrentAdvancedPerms, DifferenceOfPerms)
                                 If isinheritedMode = True Or ispropogateMode = True Then
                                     If PresentBaseInheritedPermissions.Count > 0 Or CurrentAdvancedPerms.Count > 0 Then
-                                        printAllowedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, CurrentAdvancedPerms, _
+                                        StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, CurrentAdvancedPerms, _
                                                            DifferenceOfPerms, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions,
                                                            strCurrentSID, FAILURE_ONLY, YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                                         PrintedInheritedDeny = True
@@ -429,7 +429,7 @@ Partial Public Class BuiltinReports
                     If isinheritedMode = True Or ispropogateMode = True Then
                         If PresentBaseInheritedPermissions.Count > 0 Then
                             If PrintedInheritedDeny = False Then
-                                printAllowedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, CurrentAdvancedPerms, _
+                                StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, CurrentAdvancedPerms, _
                                                        DifferenceOfPerms, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions,
                                                        strCurrentSID, DENY_ONLY, YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
 
@@ -452,7 +452,7 @@ Partial Public Class BuiltinReports
                                 SearchForEqualityPermissions(AdvancedPermissions, strCurrentSID, ExplicitDenyPerm, CurrentAdvancedPerms, DifferenceOfPerms)
                                 If isinheritedMode = True Or isExplicitMode = True Then
                                     If PresentBaseNotInheritedPermissions.Count > 0 Or CurrentAdvancedPerms.Count > 0 Then
-                                        printAllowedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, CurrentAdvancedPerms, _
+                                        StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, CurrentAdvancedPerms, _
                                                                DifferenceOfPerms, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions,
                                                                strCurrentSID, FAILURE_ONLY, NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
 
@@ -467,7 +467,7 @@ Partial Public Class BuiltinReports
                         If PresentBaseNotInheritedPermissions.Count > 0 Then
                             If PrintedNotInheritedDeny = False Then
 
-                                printAllowedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, CurrentAdvancedPerms, _
+                                StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, CurrentAdvancedPerms, _
                                                              DifferenceOfPerms, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions,
                                                             strCurrentSID, FAILURE_ONLY, NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                             End If
@@ -486,7 +486,7 @@ Partial Public Class BuiltinReports
                                 SearchForEqualityPermissions(AdvancedPermissions, strCurrentSID, ExplicitDenyPerm, CurrentAdvancedPerms, DifferenceOfPerms)
                                 If isinheritedMode = True Or ispropogateMode = True Then
                                     If PresentBaseInheritedPermissions.Count > 0 Or CurrentAdvancedPerms.Count > 0 Then
-                                        printAllowedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, CurrentAdvancedPerms, _
+                                        StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, CurrentAdvancedPerms, _
                                                            DifferenceOfPerms, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions,
                                                            strCurrentSID, ALL_ONLY, YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                                         PrintedInheritedDeny = True
@@ -501,7 +501,7 @@ Partial Public Class BuiltinReports
                     If isinheritedMode = True Or ispropogateMode = True Then
                         If PresentBaseInheritedPermissions.Count > 0 Then
                             If PrintedInheritedDeny = False Then
-                                printAllowedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, CurrentAdvancedPerms,
+                                StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, CurrentAdvancedPerms,
                                                              DifferenceOfPerms, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions,
                                                              strCurrentSID, ALL_ONLY, YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                             End If
@@ -521,7 +521,7 @@ Partial Public Class BuiltinReports
                                 SearchForEqualityPermissions(AdvancedPermissions, strCurrentSID, ExplicitDenyPerm, CurrentAdvancedPerms, DifferenceOfPerms)
                                 If isinheritedMode = True Or isExplicitMode = True Then
                                     If PresentBaseNotInheritedPermissions.Count > 0 Or CurrentAdvancedPerms.Count > 0 Then
-                                        printAllowedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, CurrentAdvancedPerms, _
+                                        StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, CurrentAdvancedPerms, _
                                                                 DifferenceOfPerms, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions,
                                                                 strCurrentSID, ALL_ONLY, NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                                         PrintedNotInheritedDeny = True
@@ -536,7 +536,7 @@ Partial Public Class BuiltinReports
                     If isinheritedMode = True Or isExplicitMode = True Then
                         If PresentBaseNotInheritedPermissions.Count > 0 Then
                             If PrintedNotInheritedDeny = False Then
-                                printAllowedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, CurrentAdvancedPerms,
+                                StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, CurrentAdvancedPerms,
                                                              DifferenceOfPerms, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions,
                                                             strCurrentSID, ALL_ONLY, NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                             End If

@@ -1526,4 +1526,9 @@ Partial Public Class BuiltinReports
         Return StoreEffectivePermissionForUserSQL(tableName, hostName, shareName, folderName, folderPath, accountName, permissions, extraValue1, extraValue2, accountType, permissionType, members, memberType, subGroupMembers, trimPath)
     End Function
 
+    ''' <summary>The name of the account with SID string strSid, looked up on the server of the item strItemPath.</summary>
+    Private Sub GetAccountNameFromSid(ByVal strItemPath As String, ByVal strSid As String, ByRef strAccountName As String)
+        GetGroupNameFromSID(strSid, GetServerNameFromUNCPath(strItemPath), strAccountName)
+    End Sub
+
 End Class
