@@ -61,7 +61,7 @@ Partial Public Class BuiltinReports
                 Exit Sub
             End If
 
-            GetPathType(ShareFolderPath, SharefolderPathType)
+            GetInitialPath(ShareFolderPath, SharefolderPathType)
             ' Work continues only when xW9ZbZ is set, IsInteractive is not "N", or yASZeZ is True.
             ' Otherwise the lack of access is logged and nothing is stored.
             If Not xW9ZbZ Is Nothing OrElse IsInteractive <> "N" Then
@@ -78,7 +78,7 @@ Partial Public Class BuiltinReports
             ' Recursive calls pass a DirectoryEntry path with fromGroup = True, so only the
             ' top-level path goes through GetTargetPath.
             If Not fromGroup Then
-                GetTargetPath(strGrouppath, Grouppath)
+                GetUserADsPath(strGrouppath, Grouppath)
             Else
                 Grouppath = strGrouppath
             End If
@@ -107,7 +107,7 @@ Partial Public Class BuiltinReports
             ' search instead of reading member. A token of 2 matches neither branch, so such a
             ' group is neither expanded nor searched.
             If lngPrimaryGroupToken <> 2 And (lngPrimaryGroupToken <> 517 And lngPrimaryGroupToken <> 515 And lngPrimaryGroupToken <> 516 And lngPrimaryGroupToken <> 514 And lngPrimaryGroupToken <> 513 And lngPrimaryGroupToken <> 518) Then
-                CheckConnectionHostName(ep, Grouppath, String.Empty, True, False)
+                ShowDetailedProgressTrack(ep, Grouppath, String.Empty, True, False)
                 If yASZeZ Then
                     ' With yASZeZ True the current credentials are used. Otherwise OnDZoZ and
                     ' LfNrPZ are passed as user name and password, and every bind below follows
@@ -173,12 +173,12 @@ Partial Public Class BuiltinReports
                                     For Each objProperty In ObjSearchResult.Properties("objectSid")
                                         ' objectSid holds the binary SID, read from offset 0.
                                         strSid = New System.Security.Principal.SecurityIdentifier(CType(objProperty, Byte()), 0)
-                                        Call FindDomainNameFromSid(strSid, AssignedDomainController, PrimaryGroupName, PrimaryAccountType, "")
+                                        Call TranslateAccountSid(strSid, AssignedDomainController, PrimaryGroupName, PrimaryAccountType, "")
                                         ' Only results that resolve to "User" and whose ADsPath is
                                         ' found are stored; all others are skipped without a log
                                         ' entry.
                                         If PrimaryAccountType = "User" Then
-                                            GetADsPathFromAccountName(PrimaryGroupName, ForeignDomainName)
+                                            GetUserADsPath(PrimaryGroupName, ForeignDomainName)
                                             If Not String.IsNullOrEmpty(ForeignDomainName) Then
                                                 If yASZeZ Then
                                                     acctObjstatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(ForeignDomainName, "", "", False)
@@ -276,7 +276,7 @@ Partial Public Class BuiltinReports
         Dim acctObjstatus As NTFSSecurityManagementSuiteCommon.AccountObjectStatus = Nothing
         Dim SharefolderPathType As String = String.Empty
         Try
-            GetPathType(ShareFolderPath, SharefolderPathType)
+            GetInitialPath(ShareFolderPath, SharefolderPathType)
             ' For token 513 the filter is "(&(primarygroupid=513)(objectclass=*))".
             strSearchFilter = "(&(primarygroupid=" & lngPrimaryGroupToken & ")(objectclass=*))"
             strDomainADsPath = "LDAP://" & AssignedDomainController
@@ -287,7 +287,7 @@ Partial Public Class BuiltinReports
                 objDomain = New DirectoryEntry(strDomainADsPath)
             End If
             If Not objDomain Is Nothing Then
-                CheckConnectionHostName(ep, MainGroupName, String.Empty, True, False)
+                ShowDetailedProgressTrack(ep, MainGroupName, String.Empty, True, False)
                 Dim strEntAttributes() As String = {"name", "displayname"}
                 objSearcher = New DirectorySearcher(objDomain, strSearchFilter)
                 ' SizeLimit 0 leaves the count to the server limit. PageSize 999 turns on paged
@@ -302,9 +302,9 @@ Partial Public Class BuiltinReports
                 For Each objResult In objSearcher.FindAll()
                     For Each objProperty In objResult.Properties("objectSid")
                         objSID = New System.Security.Principal.SecurityIdentifier(CType(objProperty, Byte()), 0)
-                        Call FindDomainNameFromSid(objSID, AssignedDomainController, AccountName, account_Type, "")
+                        Call TranslateAccountSid(objSID, AssignedDomainController, AccountName, account_Type, "")
                         If account_Type = "User" Then
-                            GetADsPathFromAccountName(AccountName, DomainName)
+                            GetUserADsPath(AccountName, DomainName)
                             If Not String.IsNullOrEmpty(DomainName) Then
                                 If yASZeZ Then
                                     acctObjstatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(DomainName, "", "", False)

@@ -1531,4 +1531,21 @@ Partial Public Class BuiltinReports
         GetGroupNameFromSID(strSid, GetServerNameFromUNCPath(strItemPath), strAccountName)
     End Sub
 
+    ''' <summary>The SID of a directory group entry (False when it has none).</summary>
+    Private Function GetCustomPrimaryGroup(ByVal objGroup As DirectoryServices.DirectoryEntry, ByRef objSid As Object) As Boolean
+        Try
+            objSid = New System.Security.Principal.SecurityIdentifier(DirectCast(objGroup.Properties("objectSid").Value, Byte()), 0)
+            Return True
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "GetCustomPrimaryGroup")
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>The relative ID (last part) of a SID string: "S-1-5-21-1-2-3-513" gives 513.</summary>
+    Private Function GetRIDFromSID(ByVal strSid As String, ByRef intRid As Integer) As Boolean
+        Dim arrParts As String() = strSid.Split("-"c)
+        Return Integer.TryParse(arrParts(arrParts.Length - 1), intRid)
+    End Function
+
 End Class
