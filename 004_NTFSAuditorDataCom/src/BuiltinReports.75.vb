@@ -58,22 +58,22 @@ Partial Public Class BuiltinReports
                     ur.TryGetValue(sSID & "$AllowNI", strAllowIsNotInher)
                     ur.TryGetValue(sSID & "$DenyNI", strdenyNotInher)
 
-                    strAllowIsInher = FilterOut(strAllowIsInher)
-                    strdenyInher = FilterOut(strdenyInher)
-                    strAllowIsNotInher = FilterOut(strAllowIsNotInher)
-                    strdenyNotInher = FilterOut(strdenyNotInher)
+                    strAllowIsInher = RemoveDuplicatePermissions(strAllowIsInher)
+                    strdenyInher = RemoveDuplicatePermissions(strdenyInher)
+                    strAllowIsNotInher = RemoveDuplicatePermissions(strAllowIsNotInher)
+                    strdenyNotInher = RemoveDuplicatePermissions(strdenyNotInher)
 
                     ' Order matters here. The inherited deny is applied to the inherited allow
                     ' alone, and the explicit allow is appended only afterwards. The explicit deny
                     ' is applied last to the combined list, so an explicit allow never passes
                     ' through the inherited deny step.
-                    AllowMinusDeny(strAllowIsInher, strdenyInher, strSumAllow)
+                    ComputeEffectivePermissions(strAllowIsInher, strdenyInher, strSumAllow)
                     strAllowIsNotInher = strAllowIsNotInher & strSumAllow
-                    AllowMinusDeny(strAllowIsNotInher, strdenyNotInher, strCombinedAllow)
-                    strCombinedAllow = FilterOut(strCombinedAllow)
+                    ComputeEffectivePermissions(strAllowIsNotInher, strdenyNotInher, strCombinedAllow)
+                    strCombinedAllow = RemoveDuplicatePermissions(strCombinedAllow)
                     strSumAllow = ""
                     strSumAllow = strSumAllow & strCombinedAllow
-                    strSumAllow = FilterOut(strSumAllow)
+                    strSumAllow = RemoveDuplicatePermissions(strSumAllow)
 
                     ' A key that is not a valid SID string makes this constructor throw. The catch
                     ' is outside the loop, so every remaining account for this folder is then
@@ -83,7 +83,7 @@ Partial Public Class BuiltinReports
 
                     strMemberName = String.Empty
                     sidMemberType = String.Empty
-                    GetMemberNameAndType(sidMember, AssignedServerName, strMemberName, sidMemberType, "")
+                    TranslateAccountSid(sidMember, AssignedServerName, strMemberName, sidMemberType, "")
                     ' Cleared for every account, so member records of a previous group never
                     ' attach to another account's rows.
                     ef.Clear()
@@ -148,12 +148,12 @@ Partial Public Class BuiltinReports
                                 ' MemberType and SubGroupMembers only while eg's first five
                                 ' columns are added in the order above. Adding or reordering a
                                 ' column before them changes what is passed here.
-                                AddStoredGroupMember(totalRow(j)(2), totalRow(j)(3), totalRow(j)(4))
+                                WriteGroupMembersToList(totalRow(j)(2), totalRow(j)(3), totalRow(j)(4))
                             Next
                         Else
                             norUMZ = strMemberName
                             ef.Clear()
-                            GetMemberInformation(ObjectType.Person, strMemberName, AssignedServerName)
+                            GetMemberInformation(ObjectType.User, strMemberName, AssignedServerName)
                         End If
                     End If
                     ' Only "User" accounts get the administrator and current-user additions;
@@ -174,13 +174,13 @@ Partial Public Class BuiltinReports
                             strSumAllow = strSumAllow & "Read Permissions" & "#" & "Change Permissions" & "#"
                         End If
                     End If
-                    strSumAllow = FilterOut(strSumAllow)
+                    strSumAllow = RemoveDuplicatePermissions(strSumAllow)
                     ' A trailing "#" leaves an empty last element, and empty entries are skipped.
                     ' For example, "Read Permissions#Change Permissions#" becomes "Read
                     ' Permissions " and "Change Permissions ", each on its own CRLF-terminated
                     ' line.
                     varTempSTr = Split(strSumAllow, "#")
-                    If Not ValidateArrayIsEmpty(varTempSTr) Then
+                    If Not IsArrayEmpty(varTempSTr) Then
                         For intLoopIndex As Integer = 0 To varTempSTr.Length - 1
                             If Not String.IsNullOrEmpty(varTempSTr(intLoopIndex)) Then
                                 If Not String.IsNullOrEmpty(strGroup.ToString()) Then
@@ -191,11 +191,11 @@ Partial Public Class BuiltinReports
                             End If
                         Next
                     End If
-                    If ExtractEffectiveAndHeavAccess(varTempSTr) Then
+                    If IsFullControlPermission(varTempSTr) Then
                     End If
                     ' One row is written per member record in ef, or a single row with empty
                     ' member fields when ef is empty.
-                    If ValidateArrayIsEmpty(varTempSTr) Then
+                    If IsArrayEmpty(varTempSTr) Then
                         If ef.Count > 0 Then
                             For Each colRecord As Object In ef
                                 dyMem = colRecord.Members
@@ -389,13 +389,13 @@ Partial Public Class BuiltinReports
                     Next
                 ElseIf Not lngSubFolderlevel = 0 Or IncludeLeaf Then
                     If IncludeUpto Then
-                        ChildObjectUpto(ShareFolder, 0, strSubDirs)
+                        ProcessSVFoldersUptoNLevels(ShareFolder, 0, strSubDirs)
                     ElseIf IncludeOnlyon Then
-                        ChildObjectOnSpecifiedLevel(ShareFolder, 0, strSubDirs)
+                        ProcessSVFoldersOnlyNLevels(ShareFolder, 0, strSubDirs)
                     ElseIf IncludeAfter Then
-                        ChildObjectAfterSpecifiedLevel(ShareFolder, 0, strSubDirs)
+                        ProcessSVFolderAfterNLevles(ShareFolder, 0, strSubDirs)
                     ElseIf IncludeLeaf Then
-                        ChildObjectOnLeafNode(ShareFolder, strSubDirs)
+                        ProcessSVFolderLeafNLevels(ShareFolder, strSubDirs)
                     End If
                     For Each strSubDir1 In strSubDirs
                         If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) = True Then
@@ -425,13 +425,13 @@ Partial Public Class BuiltinReports
                     Next
                 ElseIf Not lngSubFolderlevel = 0 Or IncludeLeaf Then
                     If IncludeUpto Then
-                        ChildObjectUpto(ShareFolder, 0, strSubDirs)
+                        ProcessSVFoldersUptoNLevels(ShareFolder, 0, strSubDirs)
                     ElseIf IncludeOnlyon Then
-                        ChildObjectOnSpecifiedLevel(ShareFolder, 0, strSubDirs)
+                        ProcessSVFoldersOnlyNLevels(ShareFolder, 0, strSubDirs)
                     ElseIf IncludeAfter Then
-                        ChildObjectAfterSpecifiedLevel(ShareFolder, 0, strSubDirs)
+                        ProcessSVFolderAfterNLevles(ShareFolder, 0, strSubDirs)
                     ElseIf IncludeLeaf Then
-                        ChildObjectOnLeafNode(ShareFolder, strSubDirs)
+                        ProcessSVFolderLeafNLevels(ShareFolder, strSubDirs)
                     End If
                     For Each strSubDir1 In strSubDirs
                         If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) = True Then
@@ -541,7 +541,7 @@ Partial Public Class BuiltinReports
                 ' the error text is appended, so the stored values can still be longer. For
                 ' example, a 250-character path keeps its first 170 characters followed by "
                 ' <message> ".
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = ADTable.AccessTable Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     If strErrorDescription = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
                         strErrorDescription = "The specified path, file name, or both are too long."
