@@ -52,15 +52,15 @@ Partial Public Class BuiltinReports
         Dim strFileAuditStatus As String = String.Empty
 
         Try
-            strshareName = GetShareFolderNameFromUNCPath(strBaseFolderPath)
+            strshareName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strshareName = System.IO.Path.GetFileName(strshareName)
 
-            Call DoEffectiveAccessCalculation(strValidatePath, strFileAuditStatus)
+            Call GetRemainingPath(strValidatePath, strFileAuditStatus)
             ' For the share root, the server share path is the base path itself. For a subfolder
             ' it is "\\" followed by the parent part of the value GetShareFolderNameFromUNCPath
             ' returns.
-            If String.Equals(strBaseFolderPath, strValidatePath) Then
-                strServerSharePath = strBaseFolderPath
+            If String.Equals(strShareUNCPath, strValidatePath) Then
+                strServerSharePath = strShareUNCPath
                 strsharedfolder = GetShareFolderNameFromUNCPath(strValidatePath)
                 strsharedfolder = System.IO.Path.GetFileName(strsharedfolder)
             Else
@@ -86,7 +86,7 @@ Partial Public Class BuiltinReports
                 objAuthorizationRuleCollections = objDirectorySecuritys.GetAccessRules(True, True, GetType(SecurityIdentifier))
             End If
 
-            GetExecutableDetails(objDirectorySecuritys, strStartPath, strExecutableFileStatus)
+            GetFolderOwner(objDirectorySecuritys, strStartPath, strExecutableFileStatus)
             If IsInteractive = "N" Then
                 ValidatorInfo.OpenStream.WriteLine(strValidatePath)
                 Me.WriteToStatusFile(ValidatorInfo, strValidatePath)
@@ -208,16 +208,16 @@ Partial Public Class BuiltinReports
                 blnAssignedDomainController = True
             End If
             ' The value filled here is stored as the last path column of each summary row.
-            DoEffectiveAccessCalculation(strValidatePath, strContainerPath)
+            GetRemainingPath(strValidatePath, strContainerPath)
             objAuthorizationRuleCollections = objDirectorySecuritys.GetAccessRules(True, True, GetType(SecurityIdentifier))
-            strShareFolderName = GetShareFolderNameFromUNCPath(strBaseFolderPath)
+            strShareFolderName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strShareFolderName = System.IO.Path.GetFileName(strShareFolderName)
             For Each objFileSystemAccessRule In objAuthorizationRuleCollections
                 Dim strtemp As String = ""
                 ' strActualDomainName comes back from this call holding the SID type name ("User",
                 ' "Group", "Alias", "Well Known Sid"). The branches below compare it against those
                 ' names.
-                GetTrusteeNameandDomain(objFileSystemAccessRule.IdentityReference, strServerName, strActualAccountName, strActualDomainName, strtemp)
+                TranslateAccountSid(objFileSystemAccessRule.IdentityReference, strServerName, strActualAccountName, strActualDomainName, strtemp)
                 ' Only Deny entries produce report rows. Allow entries are skipped after their
                 ' trustee has been resolved.
                 If objFileSystemAccessRule.AccessControlType = AccessControlType.Deny Then
@@ -225,7 +225,7 @@ Partial Public Class BuiltinReports
                     blnIsPermissionNamefound = False
                     ' GetPermissions sets blnIsPermissionNamefound. When it is True,
                     ' strOldPermission holds the right names separated by "#".
-                    strFileSystemRights = GetPermissions(objFileSystemAccessRule.FileSystemRights, blnIsPermissionNamefound, strOldPermission)
+                    strFileSystemRights = InterpretAccessMaskBasicRights(objFileSystemAccessRule.FileSystemRights, blnIsPermissionNamefound, strOldPermission)
                     strApplyTo = GetApplyTo(objFileSystemAccessRule.InheritanceFlags, objFileSystemAccessRule.PropagationFlags, strValidatePath)
                     If objFileSystemAccessRule.IsInherited = True Then
                         strIsInheritedFrom = YES
@@ -247,14 +247,14 @@ Partial Public Class BuiltinReports
                     ' controller name is available.
                     If strActualDomainName = "User" Then
                         If (Not String.IsNullOrEmpty(strDomainName)) Then
-                            AssignedDomainController = GetDomainControllerInfo(strDomainName, objdomainName, objContext, blnDomainControllerFound,
+                            AssignedDomainController = GetDomainController(strDomainName, objdomainName, objContext, blnDomainControllerFound,
                                                                objOptions, blnDomainAssigned, objAccount, objAccountName)
                             If AssignedDomainController = String.Empty Then
                                 WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "VulnerabilitiesACEListForDenyAccess")
                             End If
                         End If
                         If (Not String.IsNullOrEmpty(AssignedDomainController)) Then
-                            Call GetObjectDetails(strActualAccountName, strTrusteeName)
+                            Call GetUserADsPath(strActualAccountName, strTrusteeName)
 
                             If (Not String.IsNullOrEmpty(strTrusteeName)) Then
                                 ' With default validator credentials, the status lookup gets empty
@@ -346,7 +346,7 @@ Partial Public Class BuiltinReports
                                     ' SubGroupMembers. This holds only while those columns are
                                     ' added after ServerName and UserName, in the order above, and
                                     ' no other columns come before them.
-                                    GetMembersFromHashTable(CStr(drMemberdetails(i).Item(2)), CStr(drMemberdetails(i).Item(3)), CStr(drMemberdetails(i).Item(4)))
+                                    WriteGroupMembersToList(CStr(drMemberdetails(i).Item(2)), CStr(drMemberdetails(i).Item(3)), CStr(drMemberdetails(i).Item(4)))
                                 Next
 
                             Else
@@ -594,7 +594,7 @@ Partial Public Class BuiltinReports
             strDomainController = String.Empty
             strUserName = String.Empty
             If (Not String.IsNullOrEmpty(strDomainName) AndAlso Not blnDomainNameSame) Then
-                AssignedDomainController = GetDomainControllerInfo(strDomainName, objDomainName, objContext, blnDomainControllerFound,
+                AssignedDomainController = GetDomainController(strDomainName, objDomainName, objContext, blnDomainControllerFound,
                                                 objOptions, blnDomainAssigned, objAccount, objAccountName)
                 If AssignedDomainController = String.Empty Then
                     WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "GetVulnerabilitiesSubFolderForEffectiveAccess")
@@ -602,8 +602,8 @@ Partial Public Class BuiltinReports
             End If
 
             ' The share root is always processed first, whatever the subfolder options are.
-            Call TraversesubDirectory(strEffectiveAccessFolderPath, strEffectiveAccessFolderPath, "", False, False)
-            Call TraverseDirectoryForEffectiveAccess(strServerNameList, strEffectiveAccessFolderPath, blnHideIdenticalPermissions, strDomainName)
+            Call ShowDetailedProgressTrack(strEffectiveAccessFolderPath, strEffectiveAccessFolderPath, "", False, False)
+            Call GetFolderObjectPermissionsForDenyAccess(strServerNameList, strEffectiveAccessFolderPath, blnHideIdenticalPermissions, strDomainName)
             If IncludeFile Then
                 ' Level 0 with subfolders and no leaf mode walks the whole tree. A non-zero level
                 ' or leaf mode selects folders by depth instead. The options are tried in the
@@ -618,33 +618,33 @@ Partial Public Class BuiltinReports
                             blnAssignedDomainController = True
                             Exit Sub
                         End If
-                        Call TraversesubDirectory(strEffectiveAccessFolderPath, strEachList, "", False, False)
+                        Call ShowDetailedProgressTrack(strEffectiveAccessFolderPath, strEachList, "", False, False)
                         ' This skips the root folder, which was already processed above, so its
                         ' rows are not written twice. The comparison is ordinal and
                         ' case-sensitive.
                         If Not String.Equals(strEachList, strEffectiveAccessFolderPath) Then
-                            Call TraverseDirectoryForEffectiveAccess(strServerNameList, strEachList, blnHideIdenticalPermissions, strDomainName)
+                            Call GetFolderObjectPermissionsForDenyAccess(strServerNameList, strEachList, blnHideIdenticalPermissions, strDomainName)
                         End If
                     Next
 
                 ElseIf lngSubFolderLevel <> 0 Or IncludeLeaf = True Then
                     If IncludeUpto Then
-                        Call IncludeAllChildUpTo(strValidatingPath, 0, strList)
+                        Call ProcessSVFoldersUptoNLevels(strValidatingPath, 0, strList)
                     ElseIf IncludeOnlyon Then
-                        Call IncludeAllChildOnlyOn(strValidatingPath, 0, strList)
+                        Call ProcessSVFoldersOnlyNLevels(strValidatingPath, 0, strList)
                     ElseIf IncludeAfter Then
-                        Call IncludeAllChildAfter(strValidatingPath, 0, strList)
+                        Call ProcessSVFolderAfterNLevles(strValidatingPath, 0, strList)
                     ElseIf IncludeLeaf Then
-                        Call GetAllChildLeafs(strValidatingPath, strList)
+                        Call ProcessSVFolderLeafNLevels(strValidatingPath, strList)
                     End If
                     For Each strEachList In strList
                         If (Not String.IsNullOrEmpty(txtdirectoryAccount.Text.Trim())) Then
                             blnAssignedDomainController = True
                             Exit Sub
                         End If
-                        Call TraversesubDirectory(strEffectiveAccessFolderPath, strEachList, "", False, False)
+                        Call ShowDetailedProgressTrack(strEffectiveAccessFolderPath, strEachList, "", False, False)
                         If Not String.Equals(strEachList, strEffectiveAccessFolderPath) Then
-                            Call TraverseDirectoryForEffectiveAccess(strServerNameList, strEachList, blnHideIdenticalPermissions, strDomainName)
+                            Call GetFolderObjectPermissionsForDenyAccess(strServerNameList, strEachList, blnHideIdenticalPermissions, strDomainName)
                         End If
                     Next
 
@@ -658,20 +658,20 @@ Partial Public Class BuiltinReports
                             Exit Sub
                         End If
 
-                        Call TraversesubDirectory(strEffectiveAccessFolderPath, strEachList, "", False, False)
+                        Call ShowDetailedProgressTrack(strEffectiveAccessFolderPath, strEachList, "", False, False)
                         If Not String.Equals(strEachList, strEffectiveAccessFolderPath) Then
-                            Call TraverseDirectoryForEffectiveAccess(strServerNameList, strEachList, blnHideIdenticalPermissions, strDomainName)
+                            Call GetFolderObjectPermissionsForDenyAccess(strServerNameList, strEachList, blnHideIdenticalPermissions, strDomainName)
                         End If
                     Next
                 ElseIf lngSubFolderLevel <> 0 Or IncludeLeaf = True Then
                     If IncludeUpto Then
-                        Call IncludeAllChildUpTo(strValidatingPath, 0, strList)
+                        Call ProcessSVFoldersUptoNLevels(strValidatingPath, 0, strList)
                     ElseIf IncludeOnlyon Then
-                        Call IncludeAllChildOnlyOn(strValidatingPath, 0, strList)
+                        Call ProcessSVFoldersOnlyNLevels(strValidatingPath, 0, strList)
                     ElseIf IncludeAfter Then
-                        Call IncludeAllChildAfter(strValidatingPath, 0, strList)
+                        Call ProcessSVFolderAfterNLevles(strValidatingPath, 0, strList)
                     ElseIf IncludeLeaf Then
-                        Call GetAllChildLeafs(strValidatingPath, strList)
+                        Call ProcessSVFolderLeafNLevels(strValidatingPath, strList)
                     End If
 
                     For Each strEachList In strList
@@ -679,9 +679,9 @@ Partial Public Class BuiltinReports
                             blnAssignedDomainController = True
                             Exit Sub
                         End If
-                        Call TraversesubDirectory(strEffectiveAccessFolderPath, strEachList, "", False, False)
+                        Call ShowDetailedProgressTrack(strEffectiveAccessFolderPath, strEachList, "", False, False)
                         If Not String.Equals(strEachList, strEffectiveAccessFolderPath) Then
-                            Call TraverseDirectoryForEffectiveAccess(strServerNameList, strEachList, blnHideIdenticalPermissions, strDomainName)
+                            Call GetFolderObjectPermissionsForDenyAccess(strServerNameList, strEachList, blnHideIdenticalPermissions, strDomainName)
                         End If
                     Next
                 End If

@@ -1548,4 +1548,24 @@ Partial Public Class BuiltinReports
         Return Integer.TryParse(arrParts(arrParts.Length - 1), intRid)
     End Function
 
+    ''' <summary>
+    ''' The accounts named in strFilter (";"-separated) with the members found under each, for the
+    ''' deny-access summary; no filter gives an empty map (every deny rule is reported).
+    ''' </summary>
+    Private Function GetChildRelations(ByVal strFilter As String) As Dictionary(Of String, List(Of String))
+        Dim dictRelations As New Dictionary(Of String, List(Of String))(StringComparer.InvariantCultureIgnoreCase)
+        If String.IsNullOrEmpty(strFilter) Then Return dictRelations
+        For Each strAccount As String In strFilter.Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)
+            Dim strMembers As String = String.Empty
+            Dim strDomain As String = String.Empty
+            RetriveAccountDomainNameFromAccountName(strAccount, strDomain)
+            GetMemebersOfGroup(strAccount, AssignedServerName, strDomain, AssignedDomainController, String.Empty, String.Empty, String.Empty, strMembers)
+            If Not dictRelations.ContainsKey(strAccount) Then dictRelations.Add(strAccount, New List(Of String)(strMembers.Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)))
+        Next
+        Return dictRelations
+    End Function
+
+    ''' <summary>The account the deny-access report reaches the domain controller (strDomainController) with.</summary>
+    Private strUserName As String
+
 End Class
