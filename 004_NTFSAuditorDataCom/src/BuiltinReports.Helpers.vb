@@ -1565,7 +1565,10 @@ Partial Public Class BuiltinReports
         Return dictRelations
     End Function
 
-    ''' <summary>The account the deny-access report reaches the domain controller (strDomainController) with.</summary>
+    ''' <summary>
+    ''' The account the deny-access report reaches the domain controller (strDomainController) with.
+    ''' BuiltinReports.21.vb declares it too; it is not in the build yet, and when it comes in this goes.
+    ''' </summary>
     Private strUserName As String
 
 End Class
