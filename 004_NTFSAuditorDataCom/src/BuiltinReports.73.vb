@@ -131,7 +131,7 @@ Partial Public Class BuiltinReports
                     WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "GetVulnerabilitiesSubFolderForEveryOne")
                 End If
             End If
-            LogAuditFlagForHasSubFolder(strEffectiveServer, strEffectiveServer, "", False, False)
+            ShowDetailedProgressTrack(strEffectiveServer, strEffectiveServer, "", False, False)
 
             GetFolderObjectPermissionsForEveryOne(strServerName, strEffectiveServer, blnHideIdenticalPermissons, strDomainName)
 
@@ -152,7 +152,7 @@ Partial Public Class BuiltinReports
                             blnStopEffective = True
                             Return
                         End If
-                        LogAuditFlagForHasSubFolder(strEffectiveServer, strItem, "", False, False)
+                        ShowDetailedProgressTrack(strEffectiveServer, strItem, "", False, False)
                         ' if server folder and shared folder are not same 
                         If Not String.Equals(strItem, strEffectiveServer) Then
                             ' code for get Share folder information like owner,permissions etc for First of all data items added to database
@@ -167,20 +167,20 @@ Partial Public Class BuiltinReports
                     ' The first flag that is true wins, checked in the order Upto, Onlyon, After,
                     ' Leaf. If none is true, dirTo stays empty and only the root is reported.
                     If IncludeUpto Then
-                        EnumerateForAuditSubFoldersUpto(strSharefolder, 0, dirTo)
+                        ProcessSVFoldersUptoNLevels(strSharefolder, 0, dirTo)
                     ElseIf IncludeOnlyon Then
-                        EnumerateForAuditSubFoldersOnly(strSharefolder, 0, dirTo)
+                        ProcessSVFoldersOnlyNLevels(strSharefolder, 0, dirTo)
                     ElseIf IncludeAfter Then
-                        EnumerateForAuditSubFoldersAfter(strSharefolder, 0, dirTo)
+                        ProcessSVFolderAfterNLevles(strSharefolder, 0, dirTo)
                     ElseIf IncludeLeaf Then
-                        GetLeafFoldersInfo(strSharefolder, dirTo)
+                        ProcessSVFolderLeafNLevels(strSharefolder, dirTo)
                     End If
                     For Each strItem As String In dirTo
                         If Not [String].IsNullOrEmpty(txtStatus.Text.Trim()) Then
                             blnStopEffective = True
                             Return
                         End If
-                        LogAuditFlagForHasSubFolder(strEffectiveServer, strItem, "", False, False)
+                        ShowDetailedProgressTrack(strEffectiveServer, strItem, "", False, False)
 
                         ' if server folder and shared folder are not same 
                         If Not String.Equals(strItem, strEffectiveServer) Then
@@ -201,7 +201,7 @@ Partial Public Class BuiltinReports
                             blnStopEffective = True
                             Return
                         End If
-                        LogAuditFlagForHasSubFolder(strEffectiveServer, strItem, "", False, False)
+                        ShowDetailedProgressTrack(strEffectiveServer, strItem, "", False, False)
 
                         ' if server folder and shared folder are not same 
                         If Not String.Equals(strItem, strEffectiveServer) Then
@@ -213,13 +213,13 @@ Partial Public Class BuiltinReports
                 ElseIf longSubFolderlevel <> 0 Or IncludeLeaf Then
 
                     If IncludeUpto Then
-                        EnumerateForAuditSubFoldersUpto(strSharefolder, 0, dirTo)
+                        ProcessSVFoldersUptoNLevels(strSharefolder, 0, dirTo)
                     ElseIf IncludeOnlyon Then
-                        EnumerateForAuditSubFoldersOnly(strSharefolder, 0, dirTo)
+                        ProcessSVFoldersOnlyNLevels(strSharefolder, 0, dirTo)
                     ElseIf IncludeAfter Then
-                        EnumerateForAuditSubFoldersAfter(strSharefolder, 0, dirTo)
+                        ProcessSVFolderAfterNLevles(strSharefolder, 0, dirTo)
                     ElseIf IncludeLeaf Then
-                        GetLeafFoldersInfo(strSharefolder, dirTo)
+                        ProcessSVFolderLeafNLevels(strSharefolder, dirTo)
                     End If
 
                     For Each strItem As String In dirTo
@@ -227,7 +227,7 @@ Partial Public Class BuiltinReports
                             blnStopEffective = True
                             Return
                         End If
-                        LogAuditFlagForHasSubFolder(strEffectiveServer, strItem, "", False, False)
+                        ShowDetailedProgressTrack(strEffectiveServer, strItem, "", False, False)
 
                         ' if server folder and shared folder are not same 
                         If Not String.Equals(strItem, strEffectiveServer) Then
@@ -280,10 +280,10 @@ Partial Public Class BuiltinReports
         Try
             ' The share name is the last segment of the share root, and it is the same for every
             ' folder under that share.
-            strShareName = GetShareFolderNameFromUNCPath(strShareFolder)
+            strShareName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strShareName = Path.GetFileName(strShareName)
-            If String.Equals(strShareFolder, strFolderPath) Then
-                strParentFolder = strShareFolder
+            If String.Equals(strShareUNCPath, strFolderPath) Then
+                strParentFolder = strShareUNCPath
                 strFolderName = GetShareFolderNameFromUNCPath(strFolderPath)
                 strFolderName = Path.GetFileName(strFolderName)
             Else
@@ -428,12 +428,12 @@ Partial Public Class BuiltinReports
             ' Inherited rules are always read here, whatever ExcludeInheritance is set to in the
             ' caller.
             aiceAccessRules = folderAcl.GetAccessRules(True, True, GetType(SecurityIdentifier))
-            strShareFolderName2008 = GetShareFolderNameFromUNCPath(strShareFolder)
+            strShareFolderName2008 = GetShareFolderNameFromUNCPath(strShareUNCPath)
 
             strShareFolderName2008 = Path.GetFileName(strShareFolderName2008)
             For Each acrAccrule As FileSystemAccessRule In aiceAccessRules
 
-                GetUserNameFromSid(acrAccrule.IdentityReference, strFolderServerName, strAccountName, byUserName, "")
+                TranslateAccountSid(acrAccrule.IdentityReference, strFolderServerName, strAccountName, byUserName, "")
 
                 ' Only rules whose resolved account name is Everyone are reported; the comparison
                 ' ignores case.
@@ -442,7 +442,7 @@ Partial Public Class BuiltinReports
                     ' blnCheck is reset so that GetAccessType decides it for this rule. When it is
                     ' True, shvulnerabilityGroup holds a "#"-separated list of rights.
                     blnCheck = False
-                    shvulnerabilityCounter = GetAccessType(acrAccrule.FileSystemRights, blnCheck, shvulnerabilityGroup)
+                    shvulnerabilityCounter = InterpretAccessMaskBasicRights(acrAccrule.FileSystemRights, blnCheck, shvulnerabilityGroup)
                     strApplyTo = GetApplyTo(acrAccrule.InheritanceFlags, acrAccrule.PropagationFlags, strFolderPath)
                     If acrAccrule.IsInherited Then
                         strInheritedFrom = YES
@@ -475,7 +475,7 @@ Partial Public Class BuiltinReports
                             End If
                         End If
                         If Not String.IsNullOrEmpty(AssignedDomainController) Then
-                            GetValueFromUserSid(strAccountName, strAceaccountSid)
+                            GetSidFromAccountName(strAccountName, strAceaccountSid)
                             If Not String.IsNullOrEmpty(strAceaccountSid) Then
                                 ' blnByCredential chooses blank credentials over the stored
                                 ' effective user and password.
@@ -599,7 +599,7 @@ Partial Public Class BuiltinReports
                                 ' SID adds one "Inherited from:" line.
                                 If GetResourceNameFromSid(strAceaccountSid, strItem1, strResourceName) Then
                                     strListAllowType.Add(strResourceName)
-                                    GetRemoveUserindirectTypeEntry(strItem1, strAceaccountSid, arysAllowINHSID, arysAllowSid)
+                                    MergeGroupPermissionToUser(strItem1, strAceaccountSid, arysAllowINHSID, arysAllowSid)
                                 End If
                             Next
                         End If
@@ -611,7 +611,7 @@ Partial Public Class BuiltinReports
                                 ' deny entry.
                                 If astritem2 = "S-1-5-11" Then
                                     strListAllowType.Add("Authenticated Users")
-                                    GetRemoveUserindirectTypeEntry(astritem2, strAceaccountSid, arysDenySID, arysAllowSid)
+                                    MergeGroupPermissionToUser(astritem2, strAceaccountSid, arysDenySID, arysAllowSid)
                                 End If
                             End If
 
@@ -619,7 +619,7 @@ Partial Public Class BuiltinReports
                             ' GetRemoveUserindirectTypeEntry for every account, guest or not, but
                             ' no source line is added for it.
                             If astritem2 = "S-1-1-0" Then
-                                GetRemoveUserindirectTypeEntry(astritem2, strAceaccountSid, arysDenySID, arysAllowSid)
+                                MergeGroupPermissionToUser(astritem2, strAceaccountSid, arysDenySID, arysAllowSid)
                             End If
 
 
@@ -629,12 +629,12 @@ Partial Public Class BuiltinReports
                             If Not IsGuestAccount(strAceaccountSid) Then
                                 If astritem2 = "S-1-5-11" Then
                                     strListAllowType.Add("Authenticated Users")
-                                    GetRemoveUserindirectTypeEntry(astritem2, strAceaccountSid, arysDenySID, arysAllowSid)
+                                    MergeGroupPermissionToUser(astritem2, strAceaccountSid, arysDenySID, arysAllowSid)
                                 End If
                             End If
 
                             If astritem2 = "S-1-1-0" Then
-                                GetRemoveUserindirectTypeEntry(astritem2, strAceaccountSid, arysDenySID, arysAllowSid)
+                                MergeGroupPermissionToUser(astritem2, strAceaccountSid, arysDenySID, arysAllowSid)
                             End If
                         Next
                     End If

@@ -1571,4 +1571,44 @@ Partial Public Class BuiltinReports
     ''' </summary>
     Private strUserName As String
 
+    ''' <summary>Whether the account strUserSid belongs to the group strGroupSid; strGroupName gets the group's name.</summary>
+    Private Function GetResourceNameFromSid(ByVal strUserSid As String, ByVal strGroupSid As String, ByRef strGroupName As String) As Boolean
+        Return IsUserMemberOfGroup(strUserSid, strGroupSid, Nothing, strGroupName)
+    End Function
+
+    ''' <summary>The names of the accounts whose rules the folder inherits, joined with ", ".</summary>
+    Private Sub GetInheritedNames(ByVal strFolderPath As String, ByRef strInheritedNames As String)
+        Dim lstNames As New List(Of String)
+        For Each objRule As System.Security.AccessControl.FileSystemAccessRule In System.IO.Directory.GetAccessControl(strFolderPath).GetAccessRules(False, True, GetType(System.Security.Principal.NTAccount))
+            If Not lstNames.Contains(objRule.IdentityReference.Value) Then lstNames.Add(objRule.IdentityReference.Value)
+        Next
+        strInheritedNames = String.Join(", ", lstNames)
+    End Sub
+
+    ''' <summary>
+    ''' The Everyone vulnerability row of one account of the folder strObjectName: its effective
+    ''' rights from dicPermissions (two passes as elsewhere) with where they came from.
+    ''' </summary>
+    Private Sub getAclEFFPermForVulnerability(ByVal dicPermissions As Dictionary(Of String, String), ByVal strObjectName As String, ByVal strAccountSid As String, ByVal strAccountName As String, ByVal strInheritedFrom As String, ByVal strApplyTo As String, ByVal strSources As String, ByVal dicSelectedAcl As Dictionary(Of String, String), ByVal strMainFolder As String)
+        Dim strAllow As String = Nothing, strDeny As String = Nothing, strAllowNI As String = Nothing, strDenyNI As String = Nothing
+        Dim strFirstPass As String = String.Empty, strEffective As String = String.Empty
+        dicPermissions.TryGetValue(strAccountSid & ALLOW, strAllow)
+        dicPermissions.TryGetValue(strAccountSid & DENY, strDeny)
+        dicPermissions.TryGetValue(strAccountSid & ALLOW & "NI", strAllowNI)
+        dicPermissions.TryGetValue(strAccountSid & DENY & "NI", strDenyNI)
+        ComputeEffectivePermissions(strAllow, strDeny, strFirstPass)
+        ComputeEffectivePermissions(strAllowNI & strFirstPass, strDenyNI, strEffective)
+        If String.IsNullOrEmpty(strEffective) Then Exit Sub
+        StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, System.IO.Path.GetFileName(GetShareFolderNameFromUNCPath(strShareUNCPath)), strMainFolder, strObjectName, strAccountName, Replace(strEffective, PERM_SEPERATOR, " " & vbCrLf), strInheritedFrom, strApplyTo, String.Empty, ALLOW_ONLY, strSources, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, False, String.Empty)
+    End Sub
+
+    ''' <summary>The Everyone vulnerability rows of the accounts in dicAccounts (inherited or denied ones).</summary>
+    Private Sub GetSpecificUsersNTFSEffectivePermissionForVulnerabilities(ByVal dicPermissions As Dictionary(Of String, String), ByVal dicAccounts As Dictionary(Of String, String), ByVal strAccountName As String, ByVal strInheritedFrom As String, ByVal strApplyTo As String, ByVal dicSelectedAcl As Dictionary(Of String, String), ByVal strMainFolder As String)
+        For Each strSid As String In dicAccounts.Keys
+            Dim strName As String = String.Empty
+            GetGroupNameFromSID(strSid, AssignedServerName, strName)
+            getAclEFFPermForVulnerability(dicPermissions, strMainFolder, strSid, strName, strInheritedFrom, strApplyTo, "Explicitly assigned", dicSelectedAcl, strMainFolder)
+        Next
+    End Sub
+
 End Class

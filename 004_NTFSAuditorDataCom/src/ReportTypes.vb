@@ -236,6 +236,17 @@ Namespace Global.NTFSAuditorCommon.Impersonation
     End Class
 End Namespace
 
+''' <summary>Which kind of domain controller a lookup found.</summary>
+Namespace DomainHelper
+    Public Class DomainInfo
+        Public Enum DomainControllerKind As Integer
+            Writable = 0
+            [ReadOnly] = 1
+            GlobalCatalog = 2
+        End Enum
+    End Class
+End Namespace
+
 Friend Class ReportSyncObject
 End Class
 
