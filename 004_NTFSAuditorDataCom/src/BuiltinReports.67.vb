@@ -234,7 +234,7 @@ Partial Public Class BuiltinReports
                 ' ends the run here.
                 If fsTfN = False Then
                     strSerMName = GetServerNameFromUNCPath(varShareFoldersList(intCnt))
-                    fo = nk(ReportId)
+                    fo = GetExceptionalPermissions4DenyAccess(ReportId)
                     ' These shared settings must be assigned before the traversal call, because
                     ' the traversal reads them rather than taking them as parameters.
                     IncludeUpto = varEnumIncludeUptoList(intCnt)
@@ -458,7 +458,7 @@ Partial Public Class BuiltinReports
             If StoreFolderProperties(MainTable, strServerName, strShareName, strUserWithDomain, strFolderpath, strFolderacRules, "", "", False) Then
 
                 ' Only runs when the MainTable write returns True.
-                ns(strShareName, strUserWithDomain, strFolderpath, strServerName, strFolderacRules, strDomainName)
+                GetVulnerabilitiesForDestructiveAccess(strShareName, strUserWithDomain, strFolderpath, strServerName, strFolderacRules, strDomainName)
             End If
 
         Catch ex As Exception

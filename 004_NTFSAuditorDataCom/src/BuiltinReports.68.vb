@@ -88,16 +88,16 @@ Partial Public Class BuiltinReports
             eq = argShareFolderName
 
             Directory = System.IO.Directory.GetAccessControl(argShareFolderName)
-            getfolderTypeAndNetAppInfo(argShareFolderName, Plevel)
+            GetInitialPath(argShareFolderName, Plevel)
             ' Both explicit and inherited rules are read, with identities as SecurityIdentifier so
             ' ResolveSID works on raw SIDs.
             FileSysRuleCollection = Directory.GetAccessRules(True, True, GetType(SecurityIdentifier))
-            strRootFolder = GetShareFolderNameFromUNCPath(strUNCPath)
+            strRootFolder = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strRootFolder = IO.Path.GetFileName(strRootFolder)
 
             For Each SysRule In FileSysRuleCollection
 
-                ResolveSID(CType(SysRule.IdentityReference, SecurityIdentifier), strServerName, strUnResolvedSIDValue, strResolvedSIDValue, "")
+                TranslateAccountSid(CType(SysRule.IdentityReference, SecurityIdentifier), strServerName, strUnResolvedSIDValue, strResolvedSIDValue, "")
                 ' Only Allow entries are reported by this method; other entries are passed over.
                 If SysRule.AccessControlType = AccessControlType.Allow Then
 
@@ -138,7 +138,7 @@ Partial Public Class BuiltinReports
                     If strResolvedSIDValue = "User" Then
 
                         If Not String.IsNullOrEmpty(argAssignedDomainName) Then
-                            AssignedDomainController = getAssignedDomainController(argAssignedDomainName, automatedReportJobsObj, alertTypeRow, objectCreatorDeleterChecked, automatedAlertsObj, isMemberinforamtion, automatedlog, automatedTaskObj)
+                            AssignedDomainController = GetDomainController(argAssignedDomainName, automatedReportJobsObj, alertTypeRow, objectCreatorDeleterChecked, automatedAlertsObj, isMemberinforamtion, automatedlog, automatedTaskObj)
                             If AssignedDomainController = String.Empty Then
                                 WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "VulnerabilitiesACEListForDestructiveAccess")
                             End If
@@ -225,7 +225,7 @@ Partial Public Class BuiltinReports
                         If isState = True Then
                             Dim i As Integer
                             For i = (0) To memrows.Length - 1
-                                strGroupMembers(memrows(i).Item(2), memrows(i).Item(3), memrows(i).Item(4))
+                                WriteGroupMembersToList(memrows(i).Item(2), memrows(i).Item(3), memrows(i).Item(4))
                             Next
                         Else
                             norUMZ = strUnResolvedSIDValue
@@ -467,7 +467,7 @@ Partial Public Class BuiltinReports
             LfNrPZ = String.Empty
             If Not String.IsNullOrEmpty(argShareDomainName) Then
                 If Not isDomainMatched Then
-                    AssignedDomainController = getAssignedDomainController(argShareDomainName, automatedReportJobsObj, alertTypeRow, objectStatus, automatedAlertsObj, isSharePath, automateLogs, isMemberInformation)
+                    AssignedDomainController = GetDomainController(argShareDomainName, automatedReportJobsObj, alertTypeRow, objectStatus, automatedAlertsObj, isSharePath, automateLogs, isMemberInformation)
                     If AssignedDomainController = String.Empty Then
                         WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "GetVulnerabilitiesSubFolderForDenyAccess")
                     End If
@@ -476,8 +476,8 @@ Partial Public Class BuiltinReports
 
             ' The root is processed here. The loops below skip any entry equal to ep
             ' (case-sensitive) so the root is not reported twice.
-            GetSecurityInformation(ep, ep, "", False, False)
-            GetVulnerabilitiesForDenyAccess(argCurrentServerName, ep, argSecurity, argShareDomainName)
+            ShowDetailedProgressTrack(ep, ep, "", False, False)
+            GetFolderObjectPermissionsForDenyAccess(argCurrentServerName, ep, argSecurity, argShareDomainName)
 
             If IncludeFile = True Then
                 ' Full enumeration applies only with the flag set, level 0 and leaf mode off. Any
@@ -491,22 +491,22 @@ Partial Public Class BuiltinReports
                             fsTfN = True
                             Exit Sub
                         End If
-                        GetSecurityInformation(ep, folderName, "", False, False)
+                        ShowDetailedProgressTrack(ep, folderName, "", False, False)
                         If Not String.Equals(folderName, ep) Then
-                            GetVulnerabilitiesForDenyAccess(argCurrentServerName, folderName, argSecurity, argShareDomainName)
+                            GetFolderObjectPermissionsForDenyAccess(argCurrentServerName, folderName, argSecurity, argShareDomainName)
                         End If
                     Next
                 ElseIf argSubFolderlevel <> 0 Or IncludeLeaf = True Then
                     ' Level modes are checked in the order Upto, Onlyon, After, Leaf, and the
                     ' first one set wins. The walk starts at depth 0 from the share path.
                     If IncludeUpto Then
-                        GetUPTOLevel(argShareFolderName, 0, subfolderColl)
+                        ProcessSVFoldersUptoNLevels(argShareFolderName, 0, subfolderColl)
                     ElseIf IncludeOnlyon Then
-                        GetOnlyONLevel(argShareFolderName, 0, subfolderColl)
+                        ProcessSVFoldersOnlyNLevels(argShareFolderName, 0, subfolderColl)
                     ElseIf IncludeAfter Then
-                        GetAfterLevel(argShareFolderName, 0, subfolderColl)
+                        ProcessSVFolderAfterNLevles(argShareFolderName, 0, subfolderColl)
                     ElseIf IncludeLeaf Then
-                        GetLeaflevel(argShareFolderName, subfolderColl)
+                        ProcessSVFolderLeafNLevels(argShareFolderName, subfolderColl)
                     End If
 
                     For Each folderName As String In subfolderColl
@@ -514,9 +514,9 @@ Partial Public Class BuiltinReports
                             fsTfN = True
                             Exit Sub
                         End If
-                        GetSecurityInformation(ep, folderName, "", False, False)
+                        ShowDetailedProgressTrack(ep, folderName, "", False, False)
                         If Not String.Equals(folderName, ep) Then
-                            GetVulnerabilitiesForDenyAccess(argCurrentServerName, folderName, argSecurity, argShareDomainName)
+                            GetFolderObjectPermissionsForDenyAccess(argCurrentServerName, folderName, argSecurity, argShareDomainName)
                         End If
                     Next
                 End If
@@ -527,7 +527,7 @@ Partial Public Class BuiltinReports
                     For Each folderName As String In subfolderColl
                         ' In this loop the folder's security information is read before the cancel
                         ' check.
-                        GetSecurityInformation(ep, folderName, "", False, False)
+                        ShowDetailedProgressTrack(ep, folderName, "", False, False)
                         If Tboj4Z IsNot Nothing Then
                             If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) Then
                                 fsTfN = True
@@ -535,18 +535,18 @@ Partial Public Class BuiltinReports
                             End If
                         End If
                         If Not String.Equals(folderName, ep) Then
-                            GetVulnerabilitiesForDenyAccess(argCurrentServerName, folderName, argSecurity, argShareDomainName)
+                            GetFolderObjectPermissionsForDenyAccess(argCurrentServerName, folderName, argSecurity, argShareDomainName)
                         End If
                     Next
                 ElseIf argSubFolderlevel <> 0 Or IncludeLeaf = True Then
                     If IncludeUpto Then
-                        GetUPTOLevel(argShareFolderName, 0, subfolderColl)
+                        ProcessSVFoldersUptoNLevels(argShareFolderName, 0, subfolderColl)
                     ElseIf IncludeOnlyon Then
-                        GetOnlyONLevel(argShareFolderName, 0, subfolderColl)
+                        ProcessSVFoldersOnlyNLevels(argShareFolderName, 0, subfolderColl)
                     ElseIf IncludeAfter Then
-                        GetAfterLevel(argShareFolderName, 0, subfolderColl)
+                        ProcessSVFolderAfterNLevles(argShareFolderName, 0, subfolderColl)
                     ElseIf IncludeLeaf Then
-                        GetLeaflevel(argShareFolderName, subfolderColl)
+                        ProcessSVFolderLeafNLevels(argShareFolderName, subfolderColl)
                     End If
 
                     For Each folderName As String In subfolderColl
@@ -554,9 +554,9 @@ Partial Public Class BuiltinReports
                             fsTfN = True
                             Exit Sub
                         End If
-                        GetSecurityInformation(ep, folderName, "", False, False)
+                        ShowDetailedProgressTrack(ep, folderName, "", False, False)
                         If Not String.Equals(folderName, ep) Then
-                            GetVulnerabilitiesForDenyAccess(argCurrentServerName, folderName, argSecurity, argShareDomainName)
+                            GetFolderObjectPermissionsForDenyAccess(argCurrentServerName, folderName, argSecurity, argShareDomainName)
                         End If
                     Next
                 End If

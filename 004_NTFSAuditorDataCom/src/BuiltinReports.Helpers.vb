@@ -1611,4 +1611,23 @@ Partial Public Class BuiltinReports
         Next
     End Sub
 
+    ''' <summary>
+    ''' Accounts whose rights a deny/destructive-access report lists as exceptions, by account, for
+    ''' the report strReportId; this version keeps no such exception list, so there are none.
+    ''' </summary>
+    Private Function GetExceptionalPermissions4DenyAccess(ByVal strReportId As String) As Dictionary(Of String, List(Of String))
+        Return New Dictionary(Of String, List(Of String))
+    End Function
+
+    ''' <summary>The name of the account with SID string strSid as the assigned domain controller resolves it.</summary>
+    Private Sub ResolveADAccountName(ByVal strSid As String, ByRef strAccountName As String)
+        GetGroupNameFromSID(strSid, AssignedDomainController, strAccountName)
+    End Sub
+
+    ''' <summary>The basic permission text of a rule's rights; strSpecialRights gets the right names when they are special.</summary>
+    Private Function GetFileFolderAccessRights(ByVal enRights As System.Security.AccessControl.FileSystemRights, ByVal blnIsFolder As Boolean, ByRef strSpecialRights As String) As String
+        Dim blnSpecial As Boolean
+        Return InterpretAccessMaskBasicRights(enRights, blnSpecial, strSpecialRights)
+    End Function
+
 End Class

@@ -247,6 +247,14 @@ Namespace DomainHelper
     End Class
 End Namespace
 
+''' <summary>The kinds of automated alert a vulnerability report can raise.</summary>
+Namespace AutomatedAlerts
+    Public Enum AlertType As Integer
+        None = 0
+        Email = 1
+    End Enum
+End Namespace
+
 Friend Class ReportSyncObject
 End Class
 
