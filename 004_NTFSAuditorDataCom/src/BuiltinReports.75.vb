@@ -42,7 +42,7 @@ Partial Public Class BuiltinReports
         Try
             ' Evaluated once per folder before any account is processed. strAllAccountsSType is
             ' then passed unchanged to every row of this folder.
-            ExtractEffectiveAllsHeavAccess(Path, strAllAccountsSType)
+            GetInitialPath(Path, strAllAccountsSType)
             For Each sSID As String In Accounts.Keys
                 strAllowIsInher = String.Empty
                 strdenyInher = String.Empty
@@ -245,7 +245,7 @@ Partial Public Class BuiltinReports
 
         Try
 
-            ConvertDeniedPermissionstoOriginalVaue(strPath, strDBName, blndenied)
+            GetLocationPath(strPath, strDBName, blndenied)
 
             strMainQuery = "SELECT * FROM [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName() & "].dbo." & strDataTable & " Where 1=2"
 
@@ -361,7 +361,7 @@ Partial Public Class BuiltinReports
                     WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "GetVulnerabilitiesSubFolderForDifferentPermissionsFromParentFolder")
                 End If
             End If
-            GetFolderInheritance(ep, ep, "", False, False)
+            ShowDetailedProgressTrack(ep, ep, "", False, False)
             GetFolderObjectDifferentPermissionsFromParentFolder(strSearchContainerPath, ep, blnHideIdenticalPermissons, strDomain)
 
             'Check whether subfolder are wanted and recurse if necessary.
@@ -379,7 +379,7 @@ Partial Public Class BuiltinReports
                             fsTfN = True
                             Exit Sub
                         End If
-                        GetFolderInheritance(ep, strSubDir, "", False, False)
+                        ShowDetailedProgressTrack(ep, strSubDir, "", False, False)
                         ' String.Equals is ordinal and case-sensitive. The root, already scanned
                         ' before the loop, is skipped only when the traversal returns it spelled
                         ' exactly as ep.
@@ -402,7 +402,7 @@ Partial Public Class BuiltinReports
                             fsTfN = True
                             Exit Sub
                         End If
-                        GetFolderInheritance(ep, strSubDir1, "", False, False)
+                        ShowDetailedProgressTrack(ep, strSubDir1, "", False, False)
                         If Not String.Equals(strSubDir1, ep) Then
                             GetFolderObjectDifferentPermissionsFromParentFolder(strSearchContainerPath, strSubDir1, blnHideIdenticalPermissons, strDomain)
                         End If
@@ -418,7 +418,7 @@ Partial Public Class BuiltinReports
                             fsTfN = True
                             Exit Sub
                         End If
-                        GetFolderInheritance(ep, strSubDir, "", False, False)
+                        ShowDetailedProgressTrack(ep, strSubDir, "", False, False)
                         If Not String.Equals(strSubDir, ep) Then
                             GetFolderObjectDifferentPermissionsFromParentFolder(strSearchContainerPath, strSubDir, blnHideIdenticalPermissons, strDomain)
                         End If
@@ -438,7 +438,7 @@ Partial Public Class BuiltinReports
                             fsTfN = True
                             Exit Sub
                         End If
-                        GetFolderInheritance(ep, strSubDir1, "", False, False)
+                        ShowDetailedProgressTrack(ep, strSubDir1, "", False, False)
                         If Not String.Equals(strSubDir1, ep) Then
                             GetFolderObjectDifferentPermissionsFromParentFolder(strSearchContainerPath, strSubDir1, blnHideIdenticalPermissons, strDomain)
                         End If
@@ -508,7 +508,7 @@ Partial Public Class BuiltinReports
             Else
                 col2 = dir2.GetAccessRules(True, True, GetType(SecurityIdentifier))
             End If
-            GetIsFolderInherited(dir2, ShareFolder, convertedACEs)
+            GetFolderOwner(dir2, ShareFolder, convertedACEs)
             ' Non-interactive runs write each folder path to the open stream and the status file
             ' before the folder is stored.
             If IsInteractive = "N" Then
@@ -520,7 +520,7 @@ Partial Public Class BuiltinReports
                 ' Effective permissions are stored only after the folder row was written
                 ' successfully. Skipped paths get neither.
                 If StoreFolderProperties(MainTable, ShareFolder, strFolderName, strShareFolder1, Path, convertedACEs, "", "", False) Then
-                    StoreEffectivePermissionsForThreatSharesandFoldersSQL(strFolderName, strShareFolder1, Path, ShareFolder, convertedACEs, LblDomain)
+                    GetProcessUserAndGroupFromAceList(strFolderName, strShareFolder1, Path, ShareFolder, convertedACEs, LblDomain)
 
                 End If
             End If

@@ -1630,4 +1630,13 @@ Partial Public Class BuiltinReports
         Return InterpretAccessMaskBasicRights(enRights, blnSpecial, strSpecialRights)
     End Function
 
+    ''' <summary>Whether strPath is one of the sub-folders the report's folder filter excludes.</summary>
+    Private Function ValidateIsItemSkipped(ByVal strPath As String) As Boolean
+        If mDtSFSExcludeSubFolderPath Is Nothing Then Return False
+        For Each lstPaths As List(Of String) In mDtSFSExcludeSubFolderPath.Values
+            If lstPaths.Exists(Function(x) String.Equals(x.TrimEnd("\"c), strPath.TrimEnd("\"c), StringComparison.OrdinalIgnoreCase)) Then Return True
+        Next
+        Return False
+    End Function
+
 End Class
