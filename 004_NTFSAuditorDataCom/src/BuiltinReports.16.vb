@@ -148,11 +148,11 @@ Partial Public Class BuiltinReports
 
             If strDomainName = "" Then
                 strDomainName = AssignedDomainName
-                If HasDomainName(strGroupName, strDomainName) Then
+                If ContainsText(strGroupName, strDomainName) Then
                     strGroupName = RemoveFirstOccurence(strGroupName, strDomainName, "")
                 End If
             Else
-                If ContainsDomainName(strGroupName, strDomainName) Then
+                If ContainsText(strGroupName, strDomainName) Then
                     strGroupName = RemoveFirstOccurence(strGroupName, strDomainName, "")
                 End If
             End If
@@ -212,7 +212,7 @@ Partial Public Class BuiltinReports
 
                 If strDomainName = "" Then
                     strDomainName = AssignedDomainName
-                    If HasDomainName(strUserName, strDomainName) Then
+                    If ContainsText(strUserName, strDomainName) Then
                         strUserName = RemoveFirstOccurence(strUserName, strDomainName, "")
                     End If
                     ' Backslashes and slashes are stripped only on this fallback branch; when
@@ -220,7 +220,7 @@ Partial Public Class BuiltinReports
                     strUserName = Trim(strUserName.Replace("\", ""))
                     strUserName = Trim(strUserName.Replace("/", ""))
                 Else
-                    If ContainsDomainName(strUserName, strDomainName) Then
+                    If ContainsText(strUserName, strDomainName) Then
                         strUserName = RemoveFirstOccurence(strUserName, strDomainName, "")
                     End If
                 End If
@@ -257,15 +257,15 @@ Partial Public Class BuiltinReports
         Dim blnconnect As Boolean = False
 
         Try
-            nr.dwType = ResourceTypes.RESOURCETYPE_ANY
-            nr.dwScope = ResourceScopes.RESOURCE_GLOBALNET
-            nr.dwDisplayType = ResourceDisplaytypes.RESOURCEDISPLAYTYPE_SERVER
-            nr.dwUsage = ResourceUsages.RESOURCEUSAGE_CONNECTABLE
+            nr.dwType = Connectivity.NETRESOURCEType.RESOURCETYPE_ANY
+            nr.dwScope = Connectivity.NETRESOURCEScope.RESOURCE_GLOBALNET
+            nr.dwDisplayType = Connectivity.NETRESOURCEDisplayType.RESOURCEDISPLAYTYPE_SERVER
+            nr.dwUsage = Connectivity.NETRESOURCEUsage.RESOURCEUSAGE_CONNECTABLE
             nr.lpRemoteName = "\\" & strServerName & "\c$"
             ' CONNECT_INTERACTIVE lets Windows prompt for credentials when needed;
             ' CONNECT_UPDATE_PROFILE keeps the connection for later sessions. The target is
             ' the server's C$ share.
-            Result = WNetAddConnection3(lngParentHandle, nr, "", "", SharingFlags.CONNECT_UPDATE_PROFILE Or SharingFlags.CONNECT_INTERACTIVE)
+            Result = WNetAddConnection3(lngParentHandle, nr, "", "", Connectivity.CONNECT_UPDATE_PROFILE Or Connectivity.CONNECT_INTERACTIVE)
 
 
             GetErrorInfo(Result, strErrorDescription)
@@ -338,12 +338,12 @@ Partial Public Class BuiltinReports
             CredUIinfo.pszCaptionText = "Connect to" & Space(1) & ServerName.ToLower
             CredUIinfo.pszMessageText = "Connecting to" & Space(1) & ServerName.ToLower
 
-            Dim Flags As CredentialManager.CREDUI_FLAGS =
-                CredentialManager.CREDUI_FLAGS.VALIDATE_USERNAME Or
-                CredentialManager.CREDUI_FLAGS.EXPECT_CONFIRMATION Or
-                CredentialManager.CREDUI_FLAGS.GENERIC_CREDENTIALS
+            Dim Flags As CREDUI_FLAGS =
+                CREDUI_FLAGS.VALIDATE_USERNAME Or
+                CREDUI_FLAGS.EXPECT_CONFIRMATION Or
+                CREDUI_FLAGS.GENERIC_CREDENTIALS
 
-            Dim ret As CredentialManager.CredUIReturnCodes =
+            Dim ret As CredUIReturnCodes =
                 CredUI.PromptForCredentials(CredUIinfo, strServerName, 0, strUserName1, strPassword1, blnSave, Flags)
 
             If ret = CredUIReturnCodes.NO_ERROR Then
@@ -393,8 +393,8 @@ Partial Public Class BuiltinReports
         Try
 
             'Get the file and folder information
-            GetObjectandObjectType(i_strFileName, strType)
-            strFinalPath = GetShareFolderNameFromUNCPath(SelectedFolderPath)
+            GetInitialPath(i_strFileName, strType)
+            strFinalPath = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strFinalPath = System.IO.Path.GetFileName(strFinalPath)
             If strType = TYPE_FILE Then
                 GetShareFolderNameFromUNCPathForFile(i_strFileName, strObjName)
@@ -402,8 +402,8 @@ Partial Public Class BuiltinReports
             ElseIf strType = TYPE_FOLDER Then
                 ' The selected root keeps its full path as object name; a nested folder gets
                 ' its parent directory, prefixed with "\\".
-                If String.Equals(SelectedFolderPath, i_strFileName) Then
-                    strObjName = SelectedFolderPath
+                If String.Equals(strShareUNCPath, i_strFileName) Then
+                    strObjName = strShareUNCPath
                     strOwner = GetShareFolderNameFromUNCPath(i_strFileName)
                     strOwner = System.IO.Path.GetFileName(strOwner)
 
@@ -422,7 +422,7 @@ Partial Public Class BuiltinReports
             ' error is logged.
             fs = File.GetAccessControl(i_strFileName)
             'Get Acl and Sacl accounts
-            GetAclSaclAccounts(fs, i_strPermTrustee, strDomName)
+            GetFolderOwner(fs, i_strPermTrustee, strDomName)
 
 
             ' In non-interactive mode every object is written to the status stream and file
@@ -436,7 +436,7 @@ Partial Public Class BuiltinReports
             ' When IsSameAsParent is False, the object's ACEs are expanded in full. Otherwise
             ' a single SAME_AS_PARENT row is written, and only when i_blnExcludeInheritance is
             ' False.
-            If IsSameAsParent(i_strFileName) = False Then
+            If AllowOnlyNonsecurityAudit(i_strFileName) = False Then
 
 
                 ' ACEs are expanded only when the main-table row was added.
@@ -444,7 +444,7 @@ Partial Public Class BuiltinReports
                     If strType = TYPE_FILE Then
                         SeperateUserAndGroupsFromAceListUsingDictionaryFILE(strFinalPath, strOwner, i_strFileName, i_strPermTrustee, i_strSkipadvancepermission)
                     Else
-                        SeperateUserAndGroupsFromAceListUsingDictionaryFOLDER(strFinalPath, strOwner, i_strFileName, i_strPermTrustee, i_strSkipadvancepermission)
+                        SeperateUserAndGroupsFromAceListUsingDictionaryFOLDERFILE(strFinalPath, strOwner, i_strFileName, i_strPermTrustee, i_strSkipadvancepermission)
                     End If
 
                 End If
@@ -465,7 +465,7 @@ Partial Public Class BuiltinReports
 
                                 ' iMWy is read again after GetSelectedAccountsFromDB; on this
                                 ' branch a row is written only if it is True at that point.
-                                GetSelectedAccountsFromDB(ReportId, SelectedFolderPath, MainTable, MtFKiZ)
+                                GetSelectedAccountsFromDB(ReportId, strShareUNCPath, MainTable, MtFKiZ)
 
                                 If iMWy = True Then
 
