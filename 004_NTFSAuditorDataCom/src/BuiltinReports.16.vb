@@ -148,11 +148,11 @@ Partial Public Class BuiltinReports
 
             If strDomainName = "" Then
                 strDomainName = AssignedDomainName
-                If HasDomainName(strGroupName, strDomainName) Then
+                If ContainsText(strGroupName, strDomainName) Then
                     strGroupName = RemoveFirstOccurence(strGroupName, strDomainName, "")
                 End If
             Else
-                If ContainsDomainName(strGroupName, strDomainName) Then
+                If ContainsText(strGroupName, strDomainName) Then
                     strGroupName = RemoveFirstOccurence(strGroupName, strDomainName, "")
                 End If
             End If
@@ -212,7 +212,7 @@ Partial Public Class BuiltinReports
 
                 If strDomainName = "" Then
                     strDomainName = AssignedDomainName
-                    If HasDomainName(strUserName, strDomainName) Then
+                    If ContainsText(strUserName, strDomainName) Then
                         strUserName = RemoveFirstOccurence(strUserName, strDomainName, "")
                     End If
                     ' Backslashes and slashes are stripped only on this fallback branch; when
@@ -220,7 +220,7 @@ Partial Public Class BuiltinReports
                     strUserName = Trim(strUserName.Replace("\", ""))
                     strUserName = Trim(strUserName.Replace("/", ""))
                 Else
-                    If ContainsDomainName(strUserName, strDomainName) Then
+                    If ContainsText(strUserName, strDomainName) Then
                         strUserName = RemoveFirstOccurence(strUserName, strDomainName, "")
                     End If
                 End If
@@ -257,15 +257,15 @@ Partial Public Class BuiltinReports
         Dim blnconnect As Boolean = False
 
         Try
-            nr.dwType = ResourceTypes.RESOURCETYPE_ANY
-            nr.dwScope = ResourceScopes.RESOURCE_GLOBALNET
-            nr.dwDisplayType = ResourceDisplaytypes.RESOURCEDISPLAYTYPE_SERVER
-            nr.dwUsage = ResourceUsages.RESOURCEUSAGE_CONNECTABLE
+            nr.dwType = Connectivity.NETRESOURCEType.RESOURCETYPE_ANY
+            nr.dwScope = Connectivity.NETRESOURCEScope.RESOURCE_GLOBALNET
+            nr.dwDisplayType = Connectivity.NETRESOURCEDisplayType.RESOURCEDISPLAYTYPE_SERVER
+            nr.dwUsage = Connectivity.NETRESOURCEUsage.RESOURCEUSAGE_CONNECTABLE
             nr.lpRemoteName = "\\" & strServerName & "\c$"
             ' CONNECT_INTERACTIVE lets Windows prompt for credentials when needed;
             ' CONNECT_UPDATE_PROFILE keeps the connection for later sessions. The target is
             ' the server's C$ share.
-            Result = WNetAddConnection3(lngParentHandle, nr, "", "", SharingFlags.CONNECT_UPDATE_PROFILE Or SharingFlags.CONNECT_INTERACTIVE)
+            Result = WNetAddConnection3(lngParentHandle, nr, "", "", Connectivity.CONNECT_UPDATE_PROFILE Or Connectivity.CONNECT_INTERACTIVE)
 
 
             GetErrorInfo(Result, strErrorDescription)
@@ -338,12 +338,12 @@ Partial Public Class BuiltinReports
             CredUIinfo.pszCaptionText = "Connect to" & Space(1) & ServerName.ToLower
             CredUIinfo.pszMessageText = "Connecting to" & Space(1) & ServerName.ToLower
 
-            Dim Flags As CredentialManager.CREDUI_FLAGS =
-                CredentialManager.CREDUI_FLAGS.VALIDATE_USERNAME Or
-                CredentialManager.CREDUI_FLAGS.EXPECT_CONFIRMATION Or
-                CredentialManager.CREDUI_FLAGS.GENERIC_CREDENTIALS
+            Dim Flags As CREDUI_FLAGS =
+                CREDUI_FLAGS.VALIDATE_USERNAME Or
+                CREDUI_FLAGS.EXPECT_CONFIRMATION Or
+                CREDUI_FLAGS.GENERIC_CREDENTIALS
 
-            Dim ret As CredentialManager.CredUIReturnCodes =
+            Dim ret As CredUIReturnCodes =
                 CredUI.PromptForCredentials(CredUIinfo, strServerName, 0, strUserName1, strPassword1, blnSave, Flags)
 
             If ret = CredUIReturnCodes.NO_ERROR Then
@@ -393,8 +393,8 @@ Partial Public Class BuiltinReports
         Try
 
             'Get the file and folder information
-            GetObjectandObjectType(i_strFileName, strType)
-            strFinalPath = GetShareFolderNameFromUNCPath(SelectedFolderPath)
+            GetInitialPath(i_strFileName, strType)
+            strFinalPath = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strFinalPath = System.IO.Path.GetFileName(strFinalPath)
             If strType = TYPE_FILE Then
                 GetShareFolderNameFromUNCPathForFile(i_strFileName, strObjName)
@@ -402,8 +402,8 @@ Partial Public Class BuiltinReports
             ElseIf strType = TYPE_FOLDER Then
                 ' The selected root keeps its full path as object name; a nested folder gets
                 ' its parent directory, prefixed with "\\".
-                If String.Equals(SelectedFolderPath, i_strFileName) Then
-                    strObjName = SelectedFolderPath
+                If String.Equals(strShareUNCPath, i_strFileName) Then
+                    strObjName = strShareUNCPath
                     strOwner = GetShareFolderNameFromUNCPath(i_strFileName)
                     strOwner = System.IO.Path.GetFileName(strOwner)
 
@@ -422,7 +422,7 @@ Partial Public Class BuiltinReports
             ' error is logged.
             fs = File.GetAccessControl(i_strFileName)
             'Get Acl and Sacl accounts
-            GetAclSaclAccounts(fs, i_strPermTrustee, strDomName)
+            GetFolderOwner(fs, i_strPermTrustee, strDomName)
 
 
             ' In non-interactive mode every object is written to the status stream and file
@@ -436,15 +436,15 @@ Partial Public Class BuiltinReports
             ' When IsSameAsParent is False, the object's ACEs are expanded in full. Otherwise
             ' a single SAME_AS_PARENT row is written, and only when i_blnExcludeInheritance is
             ' False.
-            If IsSameAsParent(i_strFileName) = False Then
+            If AllowOnlyNonsecurityAudit(i_strFileName) = False Then
 
 
                 ' ACEs are expanded only when the main-table row was added.
-                If AddObjectToMainTable(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False) = True Then
+                If StoreFileProperties(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False) = True Then
                     If strType = TYPE_FILE Then
                         SeperateUserAndGroupsFromAceListUsingDictionaryFILE(strFinalPath, strOwner, i_strFileName, i_strPermTrustee, i_strSkipadvancepermission)
                     Else
-                        SeperateUserAndGroupsFromAceListUsingDictionaryFOLDER(strFinalPath, strOwner, i_strFileName, i_strPermTrustee, i_strSkipadvancepermission)
+                        SeperateUserAndGroupsFromAceListUsingDictionaryFOLDERFILE(strFinalPath, strOwner, i_strFileName, i_strPermTrustee, i_strSkipadvancepermission)
                     End If
 
                 End If
@@ -459,30 +459,30 @@ Partial Public Class BuiltinReports
                         If String.Equals(ReportId, "Report225", StringComparison.InvariantCultureIgnoreCase) Then
                             If iMWy = True Then
 
-                                AddObjectToMainTable(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
-                                InsertPermissionRecord(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
+                                StoreFileProperties(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
+                                StoreFolderSecurity(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
                             Else
 
                                 ' iMWy is read again after GetSelectedAccountsFromDB; on this
                                 ' branch a row is written only if it is True at that point.
-                                GetSelectedAccountsFromDB(ReportId, SelectedFolderPath, MainTable, MtFKiZ)
+                                GetSelectedAccountsFromDB(ReportId, strShareUNCPath, MainTable, MtFKiZ)
 
                                 If iMWy = True Then
 
-                                    AddObjectToMainTable(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
-                                    InsertPermissionRecord(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
+                                    StoreFileProperties(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
+                                    StoreFolderSecurity(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
                                 End If
                             End If
                         Else
 
-                            AddObjectToMainTable(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
-                            InsertPermissionRecord(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
+                            StoreFileProperties(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
+                            StoreFolderSecurity(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
 
                         End If
                     Else
 
-                        AddObjectToMainTable(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
-                        InsertPermissionRecord(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
+                        StoreFileProperties(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
+                        StoreFolderSecurity(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
 
                     End If
                 End If
@@ -507,198 +507,6 @@ Partial Public Class BuiltinReports
             strExcSP = Nothing
             strExcSPAccount = Nothing
 
-        End Try
-    End Sub
-
-    ''' <summary>
-    ''' Expands one file's ACL across threads and passes the collected accounts on; for
-    ''' Report225, accounts from fb are added first.
-    ''' </summary>
-    Private Sub SeperateUserAndGroupsFromAceListUsingDictionaryFILE(ByRef i_strShareFolderName As String, ByRef i_strObjectName As String, ByRef i_strFilecatType As String, i_strPermTrustee As String, i_strSkipadvancepermission As String)
-        Dim objReports As New ThreadSafeObjectFILE
-        objReports.objParent = Me
-        Dim fs As FileSecurity = Nothing
-        objReports.AceList = Nothing
-        objReports.strServerName = String.Empty
-        objReports.translatedUsersWithAccountType = New Dictionary(Of String, String)
-        objReports.translatedUsersWithoutAccountType = New Dictionary(Of String, String)
-
-        objReports.translatedGroupWithAccountType = New Dictionary(Of String, String)
-        objReports.translatedGroupWithoutAccountType = New Dictionary(Of String, String)
-
-        objReports.translatedWellKnownSidsWithAccountType = New Dictionary(Of String, String)
-        objReports.translatedWellKnownSidsWithoutAccountType = New Dictionary(Of String, String)
-        Try
-            Dim strDomain As String = ""
-            objReports.strServerName = GetServerNameFromUNCPath(i_strFilecatType)
-            AssignedServerName = objReports.strServerName
-
-
-            eq = i_strFilecatType
-
-            fs = File.GetAccessControl(i_strFilecatType)
-
-
-            If ExcludeInheritance = True Then
-                ' With ExcludeInheritance only explicit ACEs are read; otherwise inherited
-                ' ones are included. Rules come back as SecurityIdentifier, so reading the ACL
-                ' triggers no name lookup.
-                objReports.AceList = fs.GetAccessRules(True, False, GetType(SecurityIdentifier))
-            Else
-                objReports.AceList = fs.GetAccessRules(True, True, GetType(SecurityIdentifier))
-            End If
-            GetAclSaclAccounts(fs, objReports.strServerName, strDomain)
-            Dim options As ParallelOptions = New ParallelOptions()
-            ' Limits the worker count to the number of logical processors.
-            options.MaxDegreeOfParallelism = System.Environment.ProcessorCount
-            ' The body runs once per rule index, from 0 to Count - 1, on up to ProcessorCount
-            ' threads. The dictionaries of objReports are read only after the loop returns.
-            ' With no rules the body never runs and the loop still counts as completed.
-            Dim results As ParallelLoopResult = Parallel.[For](0, objReports.AceList.Count, options, AddressOf objReports.ParallelLoopBodyFILE)
-            ' IsCompleted is False only when the body ended the loop early; an exception in
-            ' the body reaches the Catch below as an AggregateException.
-            If results.IsCompleted Then
-                If ReportId <> "Report225" Then
-                    SeperateUserAndGroupLists(objReports.translatedUsersWithoutAccountType, objReports.translatedUsersWithAccountType, objReports.translatedGroupWithoutAccountType, objReports.translatedGroupWithAccountType, objReports.translatedWellKnownSidsWithoutAccountType, objReports.translatedWellKnownSidsWithAccountType, i_strShareFolderName, i_strObjectName, i_strFilecatType, i_strSkipadvancepermission, strDomain)
-
-
-                Else
-                    Dim uname As String
-                    Dim AccType As String
-                    Dim AccSid As String
-                    Dim ACLCombinedEntries As List(Of String)
-                    Dim sid1 As SecurityIdentifier
-                    Dim adInfo As String
-                    Dim buitlinUserSid As String
-                    Dim WellKnownAccountsDetails As New Dictionary(Of String, String)
-
-                    For Each kvp As String In fb.Keys
-                        AccSid = String.Empty
-                        uname = String.Empty
-                        AccType = String.Empty
-                        adInfo = String.Empty
-                        ACLCombinedEntries = New List(Of String)
-                        buitlinUserSid = String.Empty
-                        buitlinUserSid = kvp
-
-                        ' Every key comes from fb.Keys, so TryGetValue always finds it and
-                        ' replaces the list created above.
-                        fb.TryGetValue(kvp, ACLCombinedEntries)
-
-                        If IsInteractive <> "Y" Then
-
-                            ' With an empty list no SID lookup is tried, and the account is
-                            ' logged as untranslated.
-                            If ACLCombinedEntries.Count > 0 Then
-
-                                If Not String.IsNullOrEmpty(ACLCombinedEntries.Item(0).ToString()) Then
-                                    ' The first list entry is used in the place of
-                                    ' i_strPermTrustee; i_strPermTrustee is the fallback when
-                                    ' that yields no SID.
-                                    AccSid = GetAccountSid(kvp, ACLCombinedEntries.Item(0).ToString())
-                                End If
-
-                                If String.IsNullOrEmpty(AccSid) Then
-                                    AccSid = GetAccountSid(kvp, i_strPermTrustee)
-                                End If
-
-                            End If
-
-
-                        Else
-                            If ACLCombinedEntries.Count > 0 Then
-
-                                If Not String.IsNullOrEmpty(ACLCombinedEntries.Item(0).ToString()) Then
-                                    AccSid = GetAccountSid(kvp, ACLCombinedEntries.Item(0).ToString())
-                                End If
-
-                                If String.IsNullOrEmpty(AccSid) Then
-                                    AccSid = GetAccountSid(kvp, i_strPermTrustee)
-                                End If
-
-                            End If
-
-                        End If
-
-                        If Not String.IsNullOrEmpty(AccSid) Then
-                            sid1 = New SecurityIdentifier(AccSid)
-                            TranslateAccountSid(sid1, i_strPermTrustee, uname, AccType, "")
-
-                            If String.Equals(uname, UNKNOWN_ACCOUNT, StringComparison.InvariantCultureIgnoreCase) Then
-                                WriteToLog(Err.Number, "Unable to translate the account" & Space(1) & buitlinUserSid & Space(1) & "on" & Space(1) & i_strPermTrustee, "Built-in Reports", "SeperateUserAndGroupsFromAceListUsingDictionaryFile")
-                            End If
-                        Else
-
-                            WriteToLog(Err.Number, "Unable to translate the account" & Space(1) & buitlinUserSid & Space(1) & "on" & Space(1) & i_strPermTrustee, "Built-in Reports", "SeperateUserAndGroupsFromAceListUsingDictionaryFile")
-
-                        End If
-
-
-                        ' An entry is added only when the translated name equals the fb key,
-                        ' ignoring case.
-                        If String.Compare(buitlinUserSid, uname, True) = 0 Then
-
-
-                            ' Any other AccType, including an empty one, adds nothing.
-                            Select Case AccType
-                                Case "User"
-                                    If Not WellKnownAccountsDetails.ContainsKey(AccSid) Then
-                                        WellKnownAccountsDetails.Add(AccSid, AccSid)
-                                    End If
-
-                                    ' The WithoutAccountType and WithAccountType dictionaries
-                                    ' are filled in pairs under one guard, so they must stay
-                                    ' in step; a key already present in the second would make
-                                    ' its Add throw and end the whole loop through the Catch.
-                                    If Not objReports.translatedUsersWithoutAccountType.ContainsKey(AccSid) Then
-
-                                        objReports.translatedUsersWithoutAccountType.Add(AccSid, "NEXP")
-                                        objReports.translatedUsersWithAccountType.Add(AccSid & "$AllowNI", "")
-                                    End If
-                                Case "Group", "Alias"
-                                    If Not WellKnownAccountsDetails.ContainsKey(AccSid) Then
-
-                                        WellKnownAccountsDetails.Add(AccSid, AccSid)
-
-                                    End If
-
-
-                                    If Not objReports.translatedGroupWithoutAccountType.ContainsKey(AccSid) Then
-
-                                        objReports.translatedGroupWithoutAccountType.Add(AccSid, "NEXP")
-                                        objReports.translatedGroupWithAccountType.Add(AccSid & "$AllowNI", "")
-
-                                    End If
-
-                                Case "Well Known Sid"
-                                    If Not WellKnownAccountsDetails.ContainsKey(AccSid) Then
-
-                                        WellKnownAccountsDetails.Add(AccSid, AccSid)
-
-
-                                    End If
-                                    If Not objReports.translatedWellKnownSidsWithoutAccountType.ContainsKey(AccSid) Then
-
-                                        objReports.translatedWellKnownSidsWithoutAccountType.Add(AccSid, "NEXP")
-                                        objReports.translatedWellKnownSidsWithAccountType.Add(AccSid & "$AllowNI", "")
-
-                                    End If
-
-                            End Select
-                        End If
-
-                    Next
-                    SeperateUserAndGroupListsDuringDBRecordInsert(objReports.translatedUsersWithoutAccountType, objReports.translatedUsersWithAccountType, objReports.translatedGroupWithoutAccountType, objReports.translatedGroupWithAccountType, objReports.translatedWellKnownSidsWithoutAccountType, objReports.translatedWellKnownSidsWithAccountType, i_strShareFolderName, i_strObjectName, i_strFilecatType, i_strSkipadvancepermission, WellKnownAccountsDetails, strDomain)
-
-
-                End If
-            Else
-                WriteToLog(Err.Number, "Parallel Loop not completed for " & i_strFilecatType, "Built-in Reports", "SeperateUserAndGroupsFromAceListUsingDictionaryFILE")
-            End If
-
-        Catch ex As Exception
-
-            WriteToLog(Err.Number, Err.Description, "Built-in Reports", "SeperateUserAndGroupsFromAceListUsingDictionary_FILE")
         End Try
     End Sub
 

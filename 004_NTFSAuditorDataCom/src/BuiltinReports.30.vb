@@ -149,7 +149,7 @@ Partial Public Class BuiltinReports
 
                     bIsSecurityFound = OpenConnection(cmdIdentifiedPermissions, CurrentPath("PowerSearch.dat"))
 
-                    jp(strFolderPath, strLocalPath, False)
+                    GetLocationPath(strFolderPath, strLocalPath, False)
 
                     If bIsSecurityFound Then
                         strSelectStatement = "SELECT * FROM  [tblFolders-PowerSearch-Security] Where 1=2"
@@ -225,7 +225,7 @@ Partial Public Class BuiltinReports
 
         Try
 
-            jp(strFullFolderPath, strFolderPath1, False)
+            GetLocationPath(strFullFolderPath, strFolderPath1, False)
 
             strSELECTQuery = "SELECT * FROM [" & ADConnectionManager.GetSQLDBName & "]." & "dbo." & strTableName & " Where 1=2"
             If blnHideIdenticalPermissons = False Then
@@ -304,33 +304,13 @@ Partial Public Class BuiltinReports
 
     End Function
 
-    Private Sub LinkToEffectiveFileDetails()
-
-        Try
-
-            'Data Flow Block
-            go = New BufferBlock(Of FolderPipeline.FolderWorkItem)(New DataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount})
-
-            'Action Block
-            ku2yQZ = New ActionBlock(Of FolderPipeline.FolderWorkItem)(AddressOf ow, New ExecutionDataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
-
-            'Dataflow Link
-            go.LinkTo(ku2yQZ, New DataflowLinkOptions With {.PropagateCompletion = True})
-
-        Catch ex As Exception
-
-            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "LinkToEffectiveFileDetails")
-
-        End Try
-    End Sub
-
     Private Function TraverseFileDetailsForPowerSearch(ByVal objEffectivePermission As FolderPipeline.FolderWorkItem) As System.Threading.Tasks.Task
 
         Try
 
             'Blank ID Row data
             If Not IsNothing(objEffectivePermission) Then
-                kv(objEffectivePermission.ServerName, objEffectivePermission.FolderName, objEffectivePermission.blnHidePerm)
+                GetFileListedAuditPermission(objEffectivePermission.ServerName, objEffectivePermission.FolderName, objEffectivePermission.blnHidePerm)
 
             End If
 

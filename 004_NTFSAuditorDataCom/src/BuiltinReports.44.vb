@@ -340,10 +340,10 @@ Partial Public Class BuiltinReports
         Dim FO_FilePath_converted As String = String.Empty
         Try
             Dim strSQL As String = String.Empty
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.Access Then
-                ConvertPathToTrimmedPath(FO_SharePath, FO_FilePath_converted, showFullPath)
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                GetLocationPath(FO_SharePath, FO_FilePath_converted, showFullPath)
                 If Not IsValidFileSize(CurrentPath(DatabaseName)) Then DatabaseName = SwapDatabase(DatabaseName)
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If showFullPath Then
                         If FO_FilePath_converted.Length > 240 AndAlso FO_FilePath_converted.Length > 240 Then
                             FO_FilePath_converted = CreateTrimmedPath(FO_FilePath_converted)
@@ -374,7 +374,7 @@ Partial Public Class BuiltinReports
         Dim FO_FilePath_converted As String = String.Empty
         Try
             Err.Number = 0
-            ConvertPathToTrimmedPath(FO_SharePath, FO_FilePath_converted, showFullPath)
+            GetLocationPath(FO_SharePath, FO_FilePath_converted, showFullPath)
             SQLQueryString = "SELECT * FROM [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strDatabase & " Where 1=2"
             If OpenSQLConnection(MySQLCn, ADConnectionManager.GetSQLDBName()) Then
                 sSQL = "Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strDatabase & " values (" & Quotes(FO_FilePath) & "," & Quotes(FO_Owner) & "," & Quotes(FO_CreationTime) & "," & Quotes(FO_FilePath_converted) & "," & Quotes(FO_LastModifiedTime) & "," & Quotes(gPubLoginID) & "," & Quotes(FO_SharePath) & ")"
@@ -405,9 +405,9 @@ Partial Public Class BuiltinReports
         Dim strSQL As String = String.Empty
         Dim FS_FileOrFolderPath_converted As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.Access Then
-                ConvertPathToTrimmedPath(FS_SharePath, FS_FileOrFolderPath_converted, showFullPath)
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseEnum.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                GetLocationPath(FS_SharePath, FS_FileOrFolderPath_converted, showFullPath)
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If showFullPath Then
                         If FS_FileOrFolderPath_converted.Length > 240 Then
                             FS_FileOrFolderPath_converted = CreateTrimmedPath(FS_FileOrFolderPath_converted)

@@ -28,10 +28,10 @@ Partial Public Class BuiltinReports
         Try
             'To Store Data in to Database
             'If Database Type is Access
-            If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.Database.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 'To Store Data in to Database
-                GetFileFolderPath(FolderPath, strFilePath, IsFolder)
+                GetLocationPath(FolderPath, strFilePath, IsFolder)
 
                 ' The size check runs before the insert is queued, so after SwapDatabase the row
                 ' goes to the newly selected file. StoreBasicFileSecurity does no such check and
@@ -40,7 +40,7 @@ Partial Public Class BuiltinReports
                     DatabaseName = SwapDatabase(DatabaseName)
                 End If
 
-                If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.Database.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Only folder paths over 240 characters are shortened, and only for Access.
                     ' The Full Path column still receives the untrimmed FolderPath.
                     If IsFolder AndAlso strFilePath.Length > 240 AndAlso strFilePath.Length > 240 Then
@@ -55,7 +55,7 @@ Partial Public Class BuiltinReports
                                         "VALUES (" & Quotes(server) & "," & Quotes(Share) & "," & Quotes(FolderName) & "," & Quotes(Foldertype) & "," & Quotes(strFilePath) & "," & Quotes(Owner) & "," & Quotes(SharePath) & "," & Quotes(FolderPath) & ")"
                 ' The Access insert is queued, not executed. True means the row was handed to the
                 ' queue, not that it was written. The last argument names the caller.
-                CreateBuiltInReportWriteReportQueue(CurrentPath(DatabaseName), StrSqlQuery, "StoreBasicFileProperties")
+                ExecuteSQL(CurrentPath(DatabaseName), StrSqlQuery, "StoreBasicFileProperties")
                 StoreBasicFileProperties = True
             Else
                 StoreBasicFileProperties = StoreBasicFilePropertiesSQL(GuidStr, server, Share, FolderName, Foldertype, FolderPath, Owner, IsFolder)
@@ -80,7 +80,7 @@ Partial Public Class BuiltinReports
         StrSqlQuery = String.Empty
         Try
 
-            GetFileFolderPath(FolderPath, strFilePath, IsFolder)
+            GetLocationPath(FolderPath, strFilePath, IsFolder)
 
             'To Store Data in to Database
             If OpenSQLConnection(sConnection, ADConnectionManager.GetSQLDBName) Then
@@ -144,10 +144,10 @@ Partial Public Class BuiltinReports
 
 
         Try
-            If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.Database.Access Then
-                GetFileFolderPath(FolderPath, strFilePath, IsFolder)
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                GetLocationPath(FolderPath, strFilePath, IsFolder)
 
-                If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.Database.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If IsFolder AndAlso strFilePath.Length > 240 AndAlso strFilePath.Length > 240 Then
                         strFilePath = CreateTrimmedPath(strFilePath)
                     End If
@@ -160,7 +160,7 @@ Partial Public Class BuiltinReports
                 ' name, not by position.
                 StrSqlQuery = "INSERT INTO " & GuidStr & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User Name],[Security],[Inherited],[Apply To],[Access Type],[SID],[Account Type],[Member of],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) " &
                                         "VALUES (" & Quotes(server) & "," & Quotes(Share) & "," & Quotes(FolderName) & "," & Quotes(strFilePath) & "," & Quotes(UserName) & "," & Quotes(Security) & "," & Quotes(Inherited) & "," & Quotes(ApplyTo) & "," & Quotes(AccessType) & "," & Quotes(SID) & "," & Quotes(AccountType) & "," & Quotes(MemberOf) & "," & Quotes(Members) & "," & Quotes(strObjectType) & "," & Quotes(SubGroup) & "," & Quotes(FolderPath) & ")"
-                CreateBuiltInReportWriteReportQueue(CurrentPath(DatabaseName), StrSqlQuery, "StoreBasicFileSecurity")
+                ExecuteSQL(CurrentPath(DatabaseName), StrSqlQuery, "StoreBasicFileSecurity")
                 StoreBasicFileSecurity = True
             Else
                 ' The SQL Server path stores the path untrimmed, because the 240-character trim
@@ -192,7 +192,7 @@ Partial Public Class BuiltinReports
         StrSqlQuery = String.Empty
 
         Try
-            GetFileFolderPath(FolderPath, strFilePath, IsFolder)
+            GetLocationPath(FolderPath, strFilePath, IsFolder)
 
             'To check the connection state
             If OpenSQLConnection(sConnection, ADConnectionManager.GetSQLDBName) Then
@@ -268,8 +268,8 @@ Partial Public Class BuiltinReports
                     AllAces = clsSecurityDescriptor.GetAccessRules(True, True, GetType(SecurityIdentifier))
                 End If
             Else
-                ' read is the alias for System.IO.File.
-                objFileSecurity = read.GetAccessControl(FolderPath)
+                ' The class constant READ hides the file's read alias (System.IO.File), so File is named in full.
+                objFileSecurity = System.IO.File.GetAccessControl(FolderPath)
                 'To check insherited permissions has to be excluded from the Audit result
                 If ExcludeInheritance = True Then
                     AllAces = objFileSecurity.GetAccessRules(True, False, GetType(SecurityIdentifier))
@@ -394,7 +394,7 @@ Partial Public Class BuiltinReports
                         HasRights = objDomainDCInfo.IsHasRights
                     Else
                         SyncLock gf
-                            Call ReadADDetails(domainuser, obj, DCName, UserName, Password, HasRights)
+                            Call GetDomainControllerInfo(domainuser, obj, DCName, UserName, Password, HasRights)
                             If DCName = String.Empty Then
                                 WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "ProcessFileAceList")
                             Else
@@ -442,7 +442,7 @@ Partial Public Class BuiltinReports
             End If
 
             'Get the Effective  permission for the object on the file
-            strWindowsAccountType = GetFileSystemAccessRightsString(ace.FileSystemRights, securityflag, permission)
+            strWindowsAccountType = InterpretAccessMaskBasicRights(ace.FileSystemRights, securityflag, permission)
             ' The inheritance and propagation flags are small flag values, so they fit in a Short.
             strApplyTo = CStr(GetApplyTo(CShort(ace.InheritanceFlags), CShort(ace.PropagationFlags), folderpath))
             If ace.IsInherited = True Then
@@ -579,7 +579,7 @@ Partial Public Class BuiltinReports
         Try
             ' The folder shown is the last path handled by ProcessACE, not one passed to this
             ' method.
-            ReportProgress(ep, "Enumerating group membership from " & strObjectName & " in " & Path.GetFileName(eq) & " folder", "", False, True)
+            ShowDetailedProgressTrack(ep, "Enumerating group membership from " & strObjectName & " in " & Path.GetFileName(eq) & " folder", "", False, True)
 
             If objType = mGlob.ObjectType.User Then
                 'To check whether the name is Local or Domain 

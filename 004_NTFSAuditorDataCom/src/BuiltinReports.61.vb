@@ -46,7 +46,7 @@ Partial Public Class BuiltinReports
                     ' With fromGroup True the caller passes a directory path directly, so the
                     ' lookup through GetADObjectPathCredUnChecked is skipped.
                     If Not fromGroup Then
-                        GetADObjectPathCredUnChecked(strGrouppath, strTempPath)
+                        GetUserADsPath(strGrouppath, strTempPath)
                     Else
                         strTempPath = strGrouppath
                     End If
@@ -79,7 +79,7 @@ Partial Public Class BuiltinReports
                         ' a group adds no rows. Every other token has its member list expanded
                         ' here.
                         If Not (lGroupToken = 2) And Not (lGroupToken = 517 Or lGroupToken = 515 Or lGroupToken = 516 Or lGroupToken = 514 Or lGroupToken = 513 Or lGroupToken = 518) Then
-                            GetDirectoryEntryFromPath(ep, strTempPath, String.Empty, True, False)
+                            ShowDetailedProgressTrack(ep, strTempPath, String.Empty, True, False)
                             ' When yASZeZ is True, binding uses the current process identity.
                             ' Otherwise it uses OnDZoZ and LfNrPZ. Every bind and status lookup in
                             ' this method follows the same rule.
@@ -159,7 +159,7 @@ Partial Public Class BuiltinReports
                                                     ' objectSid arrives as a binary value, and the SID
                                                     ' starts at offset 0 of the byte array.
                                                     objmemberSid = New SecurityIdentifier(CType(objDD, Byte()), 0)
-                                                    GetNameFromSid(objmemberSid, AssignedDomainController, dvntityName, strAccountType0, "")
+                                                    TranslateAccountSid(objmemberSid, AssignedDomainController, dvntityName, strAccountType0, "")
 
                                                     If strAccountType0 = "User" Then
                                                         ' Primary-group members are checked for status by
@@ -313,7 +313,7 @@ Partial Public Class BuiltinReports
                 objRootEntry = New DirectoryEntry(strLdapPath)
             End If
             If objRootEntry IsNot Nothing Then
-                GetDirectoryEntryFromPath(ep, MainGroupName, String.Empty, True, False)
+                ShowDetailedProgressTrack(ep, MainGroupName, String.Empty, True, False)
                 objSearch = New DirectorySearcher(objRootEntry, strFilter)
                 objSearch.SizeLimit = 0
                 objSearch.Filter = strFilter
@@ -328,7 +328,7 @@ Partial Public Class BuiltinReports
                 For Each objResult In objSearch.FindAll
                     For Each objSidValue As Object In objResult.Properties("objectSid")
                         objMemberSid = New SecurityIdentifier(CType(objSidValue, Byte()), 0)
-                        GetNameFromSid(objMemberSid, AssignedDomainController, strEntityName, strAccountType, "")
+                        TranslateAccountSid(objMemberSid, AssignedDomainController, strEntityName, strAccountType, "")
                         If strAccountType = "User" Then
                             GetSamAccountNameFromName(strEntityName, strSamAccountName)
                             If Not String.IsNullOrEmpty(strSamAccountName) Then
@@ -419,9 +419,9 @@ L1:
         Try
             ' The Access branch builds the INSERT as literal text through Quotes. Any other back
             ' end goes to the parameterized SQL Server insert.
-            If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DatabaseType.Access Then
-                GetDisplayFolderPath(strFullFolderPath, strFolderPath, blnTrimPath)
-                If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess Then
+                GetLocationPath(strFullFolderPath, strFolderPath, blnTrimPath)
+                If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess Then
                     ' Paths are shortened only when blnTrimPath is True and the display path
                     ' exceeds 240 characters. Every call in this class passes False.
                     If blnTrimPath Then
@@ -437,7 +437,7 @@ L1:
                 ' is inserted unbracketed, so it must already be a valid table name.
                 strSQL = "INSERT INTO " & strTableName & "([Host Name],[SecShareName],[SecFolderName],[SecFolderPath],[User Name],[Security],[Inherited],[Apply To],[Access Type],[Type(Inherited & Explicit)],[Account Type],[FullFolderPath]) VALUES (" + Quotes(strHostName) + "," + Quotes(strShareName) + "," + Quotes(strFolderName) + "," + Quotes(strFolderPath) + "," + Quotes(strUserName) + "," + Quotes(strSecurity) + "," + Quotes(strInherited) + "," + Quotes(strApplyTo) + "," + Quotes(strAccessType) + "," + Quotes(strTraversalOrder) + "," + Quotes(strAccountType) + "," + Quotes(strFullFolderPath) + ")"
 
-                ExecSQLStatement000(CurrentPath(DatabaseName), strSQL, "StoreBasicFolderSecurityNestedGroups")
+                ExecuteSQL(CurrentPath(DatabaseName), strSQL, "StoreBasicFolderSecurityNestedGroups")
                 blnResult = True
             Else
                 blnResult = StoreBasicFolderSecuritySQLForNestedGroups(strTableName, strHostName, strShareName, strFolderName, strFullFolderPath, strUserName, strSecurity, strInherited, strApplyTo, strAccountType, strAccessType, strTraversalOrder, strExtraInfo, "", blnTrimPath)
@@ -464,7 +464,7 @@ L1:
         Dim strFolderPath As String = String.Empty
         strSQL = String.Empty
         Try
-            GetDisplayFolderPath(strFullFolderPath, strFolderPath, blnTrimPath)
+            GetLocationPath(strFullFolderPath, strFolderPath, blnTrimPath)
             If OpenSQLConnection(objConnection, ADConnectionManager.GetSQLDBName()) Then
                 strSQL = "Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & "([Host Name],[SecShareName],[SecFolderName],[SecFolderPath],[User Name],[Security] ,[Inherited],[Apply To],[Type(Inherited & Explicit)],[Access Type],[Account Type],[FullFolderPath]) values (@HostName,@ShareName,@FolderName,@FolderPath,@UserName,@Security,@Inherited,@ApplyTo,@TraversalOrder,@AccessType,@AccountType,@FullFolderPath)"
                 objCommand = New SqlCommand(strSQL, objConnection)

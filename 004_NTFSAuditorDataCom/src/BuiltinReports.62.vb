@@ -13,7 +13,7 @@ Partial Public Class BuiltinReports
     Dim strCurrentTrusteName As String
     Dim strCurrentTrusteDomainName As String
     Dim blnStopExecution As Boolean
-    Dim mstrShareFolder As String
+    Dim strShareUNCPath As String
     Dim mstrTableName1 As String
     Dim mstrTableName2 As String
     Dim txtStopStatus As TextBox
@@ -35,7 +35,7 @@ Partial Public Class BuiltinReports
             'as the primary key length is just 256 characters. So we need to trim the path
             'before using the Add method
             If ADConnectionManager.BackEndDatabase = 0 Then
-                CheckValidFolderPathLength(strFolderPath, ValidFolderPath, blnTruncateError)
+                GetLocationPath(strFolderPath, ValidFolderPath, blnTruncateError)
                 'check whether valid path length is greater than 240 and the datasource is Access based
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     If blnTruncateError = True Then
@@ -103,7 +103,7 @@ Partial Public Class BuiltinReports
         Dim mstrInsertStatement As String = String.Empty
         Dim mcmdtBasicFolderSec As SqlClient.SqlCommand
         Try
-            CheckValidFolderPathLength(strFolderPath, ValidFolderPath, blnTruncateError)
+            GetLocationPath(strFolderPath, ValidFolderPath, blnTruncateError)
             mstrSQLStatement = "SELECT * FROM [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTable & " Where 1=2"
             If OpenSQLConnection(mcnBasicFolderSec, ADConnectionManager.GetSQLDBName()) Then
                 'SQL based report
@@ -273,7 +273,7 @@ Partial Public Class BuiltinReports
                 strSQL21 = "INSERT INTO [tblFolders-SOXPermissions] ([Folder Path],[Folder Name],[Group Name],[ManagedBy(Dn)],[E-mail], [FolderManager]) VALUES (" & Quotes(Filepath) & "," & Quotes(Folder) & "," & Quotes(strGroup) & "," & Quotes(strPath) & "," & Quotes(strmail) & ", " & Quotes(straccountType) & ")"
 
 
-                Me.StatusExecuteSQLStatement(Me.CurrentPath(DatabaseName), strSQL21, "SaveSOXPermissionsDetail")
+                Me.ExecuteSQL(Me.CurrentPath(DatabaseName), strSQL21, "SaveSOXPermissionsDetail")
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                 strSQL21 = "Insert into [" & ADConnectionManager.GetSQLTablesName() & mstrReportTableName & TimeStampName & "tblFolders-SOXPermissions] ([Folder Path],[Folder Name],[Group Name],[ManagedBy(Dn)],[E-mail],[FolderManager]) Values(@FolderPath,@FolderName,@GroupName,@ManagedBy,@Email,@FolderManager)"
                 Dim cnSOX As New SqlClient.SqlConnection
@@ -367,7 +367,7 @@ Partial Public Class BuiltinReports
         blnGetADGroup = False
 
         Try
-            mstrShareFolder = strSecuredFolderpath
+            strShareUNCPath = strSecuredFolderpath
             If Not String.IsNullOrEmpty(AssignedDomainName) Then
                 If String.Equals(strEnvironment, AssignedDomainName, StringComparison.InvariantCultureIgnoreCase) Then
                     blnGetADGroup = True
@@ -381,79 +381,79 @@ Partial Public Class BuiltinReports
 
             If Not String.IsNullOrEmpty(strEnvironment) Then
                 If Not blnGetADGroup Then
-                    AssignedDomainController = GetDomainControllerCredentials(strEnvironment, varPrincipalName, enDisplayName, blnIsDomainUser, ADUserName, blnIsStandaloneDomain, ADPassword, objInfoStruct)
+                    AssignedDomainController = GetDomainController(strEnvironment, varPrincipalName, enDisplayName, blnIsDomainUser, ADUserName, blnIsStandaloneDomain, ADPassword, objInfoStruct)
                     If AssignedDomainController = String.Empty Then
                         WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "GetVulnerabilitiesSubFolderForExplicitPermissions")
                     End If
                 End If
             End If
 
-            UpdateScanProgress(mstrShareFolder, mstrShareFolder, "", False, False)
-            GetFolderObjectPermissionsForExplicitPermissions(strHostName, mstrShareFolder, blnHideIdenticalPermissons, strEnvironment)
+            ShowDetailedProgressTrack(strShareUNCPath, strShareUNCPath, "", False, False)
+            GetFolderObjectPermissionsForExplicitPermissions(strHostName, strShareUNCPath, blnHideIdenticalPermissons, strEnvironment)
 
             If IncludeFile Then
                 If blnSubFolder And lngShareFolderlevel = 0 And Not IncludeLeaf Then
-                    TraverseDirectoryWithFileForVulnerabilities(blnSubFolder, mstrShareFolder, pathArray)
+                    TraverseDirectoryWithFileForVulnerabilities(blnSubFolder, strShareUNCPath, pathArray)
                     For Each varpath1 As String In pathArray
                         If txtStopStatus IsNot Nothing AndAlso Not String.IsNullOrEmpty(txtStopStatus.Text.Trim()) Then
                             blnStopExecution = True
                             Exit Sub
                         End If
-                        UpdateScanProgress(mstrShareFolder, varpath1, "", False, False)
-                        If Not String.Equals(varpath1, mstrShareFolder) Then
+                        ShowDetailedProgressTrack(strShareUNCPath, varpath1, "", False, False)
+                        If Not String.Equals(varpath1, strShareUNCPath) Then
                             GetFolderObjectPermissionsForExplicitPermissions(strHostName, varpath1, blnHideIdenticalPermissons, strEnvironment)
                         End If
                     Next
                 ElseIf Not (lngShareFolderlevel = 0) Or IncludeLeaf Then
                     If IncludeUpto Then
-                        GetSubFoldersUptoLevel(strSecuredFolderpath, 0, pathArray)
+                        ProcessSVFoldersUptoNLevels(strSecuredFolderpath, 0, pathArray)
                     ElseIf IncludeOnlyon Then
-                        GetSubFoldersOnlyOnLevel(strSecuredFolderpath, 0, pathArray)
+                        ProcessSVFoldersOnlyNLevels(strSecuredFolderpath, 0, pathArray)
                     ElseIf IncludeAfter Then
-                        GetSubFoldersAfterLevel(strSecuredFolderpath, 0, pathArray)
+                        ProcessSVFolderAfterNLevles(strSecuredFolderpath, 0, pathArray)
                     ElseIf IncludeLeaf Then
-                        GetLeafSubFolders(strSecuredFolderpath, pathArray)
+                        ProcessSVFolderLeafNLevels(strSecuredFolderpath, pathArray)
                     End If
                     For Each varpath1 As String In pathArray
                         If txtStopStatus IsNot Nothing AndAlso Not String.IsNullOrEmpty(txtStopStatus.Text.Trim()) Then
                             blnStopExecution = True
                             Exit Sub
                         End If
-                        UpdateScanProgress(mstrShareFolder, varpath1, "", False, False)
-                        If Not String.Equals(varpath1, mstrShareFolder) Then
+                        ShowDetailedProgressTrack(strShareUNCPath, varpath1, "", False, False)
+                        If Not String.Equals(varpath1, strShareUNCPath) Then
                             GetFolderObjectPermissionsForExplicitPermissions(strHostName, varpath1, blnHideIdenticalPermissons, strEnvironment)
                         End If
                     Next
                 End If
             ElseIf blnSubFolder And lngShareFolderlevel = 0 And Not IncludeLeaf Then
-                TraverseDirectoryForVulnerabilities(blnSubFolder, mstrShareFolder, pathArray)
+                TraverseDirectoryForVulnerabilities(blnSubFolder, strShareUNCPath, pathArray)
                 For Each varpath1 As String In pathArray
                     If txtStopStatus IsNot Nothing AndAlso Not String.IsNullOrEmpty(txtStopStatus.Text.Trim()) Then
                         blnStopExecution = True
                         Exit Sub
                     End If
-                    UpdateScanProgress(mstrShareFolder, varpath1, "", False, False)
-                    If Not String.Equals(varpath1, mstrShareFolder) Then
+                    ShowDetailedProgressTrack(strShareUNCPath, varpath1, "", False, False)
+                    If Not String.Equals(varpath1, strShareUNCPath) Then
                         GetFolderObjectPermissionsForExplicitPermissions(strHostName, varpath1, blnHideIdenticalPermissons, strEnvironment)
                     End If
                 Next
             ElseIf Not (lngShareFolderlevel = 0) Or IncludeLeaf Then
                 If IncludeUpto Then
-                    GetSubFoldersUptoLevel(strSecuredFolderpath, 0, pathArray)
+                    ProcessSVFoldersUptoNLevels(strSecuredFolderpath, 0, pathArray)
                 ElseIf IncludeOnlyon Then
-                    GetSubFoldersOnlyOnLevel(strSecuredFolderpath, 0, pathArray)
+                    ProcessSVFoldersOnlyNLevels(strSecuredFolderpath, 0, pathArray)
                 ElseIf IncludeAfter Then
-                    GetSubFoldersAfterLevel(strSecuredFolderpath, 0, pathArray)
+                    ProcessSVFolderAfterNLevles(strSecuredFolderpath, 0, pathArray)
                 ElseIf IncludeLeaf Then
-                    GetLeafSubFolders(strSecuredFolderpath, pathArray)
+                    ProcessSVFolderLeafNLevels(strSecuredFolderpath, pathArray)
                 End If
                 For Each varpath1 As String In pathArray
                     If txtStopStatus IsNot Nothing AndAlso Not String.IsNullOrEmpty(txtStopStatus.Text.Trim()) Then
                         blnStopExecution = True
                         Exit Sub
                     End If
-                    UpdateScanProgress(mstrShareFolder, varpath1, "", False, False)
-                    If Not String.Equals(varpath1, mstrShareFolder) Then
+                    ShowDetailedProgressTrack(strShareUNCPath, varpath1, "", False, False)
+                    If Not String.Equals(varpath1, strShareUNCPath) Then
                         GetFolderObjectPermissionsForExplicitPermissions(strHostName, varpath1, blnHideIdenticalPermissons, strEnvironment)
                     End If
                 Next
@@ -493,12 +493,12 @@ Partial Public Class BuiltinReports
         Dim strErrorDetails As String = String.Empty
         Dim strDirEnvironment As String = String.Empty
         Try
-            strTrimDirFolderName = GetShareFolderNameFromUNCPath(mstrShareFolder)
+            strTrimDirFolderName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strTrimDirFolderName = System.IO.Path.GetFileName(strTrimDirFolderName)
 
 
-            If String.Equals(mstrShareFolder, strCurrentFolder) Then
-                strTrimDirFolderPath = mstrShareFolder
+            If String.Equals(strShareUNCPath, strCurrentFolder) Then
+                strTrimDirFolderPath = strShareUNCPath
                 strDirFolderName = GetShareFolderNameFromUNCPath(strCurrentFolder)
                 strDirFolderName = System.IO.Path.GetFileName(strDirFolderName)
             Else
@@ -523,15 +523,15 @@ Partial Public Class BuiltinReports
             Else
                 FolderPermsCol = tDirectorySecurity.GetAccessRules(True, True, GetType(SecurityIdentifier))
             End If
-            GetFolderOwnerAndInheritanceDetail(tDirectorySecurity, strHostName, strDirEnvironment)
+            GetFolderOwner(tDirectorySecurity, strHostName, strDirEnvironment)
             If IsInteractive = "N" Then
                 ValidatorInfo.OpenStream.WriteLine(strCurrentFolder)
                 Me.WriteToStatusFile(ValidatorInfo, strCurrentFolder)
             End If
 
 
-            If SaveFolderSecurityDetails(MainTable, strHostName, strTrimDirFolderName, strDirFolderName, strCurrentFolder, strDirEnvironment, "", "", False) Then
-                CollectSOXPermissionDetails(strTrimDirFolderName, strDirFolderName, strCurrentFolder, strHostName, strDirEnvironment, strEnvironment)
+            If StoreFolderProperties(MainTable, strHostName, strTrimDirFolderName, strDirFolderName, strCurrentFolder, strDirEnvironment, "", "", False) Then
+                GetProcessUserAndGroupFromAceList(strTrimDirFolderName, strDirFolderName, strCurrentFolder, strHostName, strDirEnvironment, strEnvironment)
             End If
             Exit Sub
 
@@ -559,9 +559,9 @@ Partial Public Class BuiltinReports
                             strCurrentFolder = strCurrentFolder.Substring(0, 170)
                         End If
                     End If
-                    SaveFolderSecurityDetails(MainTable, strHostName, strTrimDirFolderName & " <" & strErrorDesc & "> ", strDirFolderName & " <" & strErrorDesc & "> ", strCurrentFolder & " <" & strErrorDesc & "> ", strDirEnvironment, "", strAccountName, True)
+                    StoreFolderProperties(MainTable, strHostName, strTrimDirFolderName & " <" & strErrorDesc & "> ", strDirFolderName & " <" & strErrorDesc & "> ", strCurrentFolder & " <" & strErrorDesc & "> ", strDirEnvironment, "", strAccountName, True)
 
-                    SaveSOXPermissionDetails(mstrTableName2, strHostName, strTrimDirFolderName & " <" & strErrorDesc & "> ", strDirFolderName & " <" & strErrorDesc & "> ", strCurrentFolder & " <" & strErrorDesc & "> ", strAccountName, strobjectManagerDN, strManagerUserDn, strGetGroupManger, strErrorDetails, "", "", "", "", "", "", "", True, "")
+                    StoreACEDetailsForSecurityVulnerabilities(mstrTableName2, strHostName, strTrimDirFolderName & " <" & strErrorDesc & "> ", strDirFolderName & " <" & strErrorDesc & "> ", strCurrentFolder & " <" & strErrorDesc & "> ", strAccountName, strobjectManagerDN, strManagerUserDn, strGetGroupManger, strErrorDetails, "", "", "", "", "", "", "", True, "")
                 End If
             End If
 

@@ -75,15 +75,15 @@ Partial Public Class BuiltinReports
             ' Rules come back keyed by SecurityIdentifier, and each one is turned into an account
             ' name and type by iw inside the loop.
             acRules = aclObjectSecurity.GetAccessRules(True, True, GetType(Security.Principal.SecurityIdentifier))
-            strShareFolderName = GetShareFolderNameFromUNCPath(bjj)
+            strShareFolderName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strShareFolderName = Path.GetFileName(strShareFolderName)
             For Each subAcRule In acRules
-                iw(subAcRule.IdentityReference, strServerName, strAccountName, strObjectType, "")
+                TranslateAccountSid(subAcRule.IdentityReference, strServerName, strAccountName, strObjectType, "")
                 ' Reset for every rule because it is read after km; otherwise a True left over
                 ' from the previous rule would change how this rule's rights are formatted.
                 blnNeedToCalculateAcessRights = False
                 'Gets access type 
-                granularAccess = km(subAcRule.FileSystemRights, blnNeedToCalculateAcessRights, strInheritType)
+                granularAccess = InterpretAccessMaskBasicRights(subAcRule.FileSystemRights, blnNeedToCalculateAcessRights, strInheritType)
 
                 'gets apply to 
                 strApplyTo = GetApplyTo(subAcRule.InheritanceFlags, subAcRule.PropagationFlags, strObjectPath)
@@ -116,7 +116,7 @@ Partial Public Class BuiltinReports
                         ' This lookup runs again for every User rule while strDomainController is
                         ' non-empty. When it is empty, the domain controller left by the share
                         ' pass is used.
-                        AssignedDomainController = ahSrJ(strDomainController, objDeAdvancedSearcher, objSearchResult, blnIsAutoRidRange,
+                        AssignedDomainController = GetDomainController(strDomainController, objDeAdvancedSearcher, objSearchResult, blnIsAutoRidRange,
                         objServerEntries, blnIsAuditorDomainAccount, subRoot, subSourceDomainName)
 
                         If AssignedDomainController = String.Empty Then
@@ -124,7 +124,7 @@ Partial Public Class BuiltinReports
                         End If
                     End If
                     If Not String.IsNullOrEmpty(AssignedDomainController) Then
-                        jg(strAccountName, strDisableADPath)
+                        GetUserADsPath(strAccountName, strDisableADPath)
                         If Not String.IsNullOrEmpty(strDisableADPath) Then
                             ' When yASZeZ is set, the status check gets empty strings instead of
                             ' OnDZoZ and LfNrPZ.
@@ -177,7 +177,7 @@ Partial Public Class BuiltinReports
                 ' The match ignores case but must be exact, so types such as "Group (Disabled)"
                 ' are not written.
                 If String.Equals(strUserType, "User (Disabled)", StringComparison.InvariantCultureIgnoreCase) Then
-                    ni(MtFKiZ, AssignedServerName, strShareFolderName, strObjectLocation, strObjectPath,
+                    StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strShareFolderName, strObjectLocation, strObjectPath,
             strAccountName, strAccessTypes.ToString, strInherited, strApplyTo, strUserType, strAccessType, strUserGroups, bld.ToString, strDomainControllerName.ToString,
             strGroupAccountInfo.ToString, strMemberOf.ToString, strFileSystemType, False, "")
 
@@ -234,7 +234,7 @@ Partial Public Class BuiltinReports
                 ' ends the run here.
                 If fsTfN = False Then
                     strSerMName = GetServerNameFromUNCPath(varShareFoldersList(intCnt))
-                    fo = nk(ReportId)
+                    fo = GetExceptionalPermissions4DenyAccess(ReportId)
                     ' These shared settings must be assigned before the traversal call, because
                     ' the traversal reads them rather than taking them as parameters.
                     IncludeUpto = varEnumIncludeUptoList(intCnt)
@@ -293,7 +293,7 @@ Partial Public Class BuiltinReports
             LfNrPZ = String.Empty
 
             If Not String.IsNullOrEmpty(strDomainName) AndAlso blnTargetDomainSearched = False Then
-                AssignedDomainController = ahSrJ(strDomainName, objDeAdvancedSearcher, objSearchResult, blnIsAutoRidRange, objServerEntries, blnIsAuditorDomainAccount,
+                AssignedDomainController = GetDomainController(strDomainName, objDeAdvancedSearcher, objSearchResult, blnIsAutoRidRange, objServerEntries, blnIsAuditorDomainAccount,
                                                                 subRoot, subSourceDomainName)
 
                 If AssignedDomainController = String.Empty Then
@@ -303,7 +303,7 @@ Partial Public Class BuiltinReports
 
             ' The root is recorded before any subfolder, so a root failure still lets the
             ' subfolders run, since that method catches its own errors.
-            il(ep, ep, "", False, False)
+            ShowDetailedProgressTrack(ep, ep, "", False, False)
             GetVulnerabilitiesACEListForDestructiveAccess(strServerName, ep, blnHideIdenticalPermissons, strDomainName)
             If IncludeFile Then
                 ' The full traversal runs only when the enumeration flag is set, the subfolder
@@ -318,7 +318,7 @@ Partial Public Class BuiltinReports
                             fsTfN = True
                             Return
                         End If
-                        il(ep, ssFolder, "", False, False)
+                        ShowDetailedProgressTrack(ep, ssFolder, "", False, False)
 
                         ' The root was already recorded above, so it is skipped if the list
                         ' contains it. String.Equals is case-sensitive here, so a differently
@@ -329,20 +329,20 @@ Partial Public Class BuiltinReports
                     Next
                 ElseIf (lngSubFolderError <> 0) Or IncludeLeaf Then
                     If IncludeUpto Then
-                        oo(strObjectPath, 0, strSubFolders)
+                        ProcessSVFoldersUptoNLevels(strObjectPath, 0, strSubFolders)
                     ElseIf IncludeOnlyon Then
-                        om(strObjectPath, 0, strSubFolders)
+                        ProcessSVFoldersOnlyNLevels(strObjectPath, 0, strSubFolders)
                     ElseIf IncludeAfter Then
-                        ol(strObjectPath, 0, strSubFolders)
+                        ProcessSVFolderAfterNLevles(strObjectPath, 0, strSubFolders)
                     ElseIf IncludeLeaf Then
-                        yYYSR(strObjectPath, strSubFolders)
+                        ProcessSVFolderLeafNLevels(strObjectPath, strSubFolders)
                     End If
                     For Each ssFolder In strSubFolders
                         If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
                             fsTfN = True
                             Return
                         End If
-                        il(ep, ssFolder, "", False, False)
+                        ShowDetailedProgressTrack(ep, ssFolder, "", False, False)
                         If Not String.Equals(ssFolder, ep) Then
                             GetVulnerabilitiesACEListForDestructiveAccess(strServerName, ssFolder, blnHideIdenticalPermissons, strDomainName)
                         End If
@@ -356,27 +356,27 @@ Partial Public Class BuiltinReports
                             fsTfN = True
                             Return
                         End If
-                        il(ep, ssFolder, "", False, False)
+                        ShowDetailedProgressTrack(ep, ssFolder, "", False, False)
                         If Not String.Equals(ssFolder, ep) Then
                             GetVulnerabilitiesACEListForDestructiveAccess(strServerName, ssFolder, blnHideIdenticalPermissons, strDomainName)
                         End If
                     Next
                 ElseIf (lngSubFolderError <> 0) Or IncludeLeaf Then
                     If IncludeUpto Then
-                        oo(strObjectPath, 0, strSubFolders)
+                        ProcessSVFoldersUptoNLevels(strObjectPath, 0, strSubFolders)
                     ElseIf IncludeOnlyon Then
-                        om(strObjectPath, 0, strSubFolders)
+                        ProcessSVFoldersOnlyNLevels(strObjectPath, 0, strSubFolders)
                     ElseIf IncludeAfter Then
-                        ol(strObjectPath, 0, strSubFolders)
+                        ProcessSVFolderAfterNLevles(strObjectPath, 0, strSubFolders)
                     ElseIf IncludeLeaf Then
-                        yYYSR(strObjectPath, strSubFolders)
+                        ProcessSVFolderLeafNLevels(strObjectPath, strSubFolders)
                     End If
                     For Each ssFolder In strSubFolders
                         If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
                             fsTfN = True
                             Return
                         End If
-                        il(ep, ssFolder, "", False, False)
+                        ShowDetailedProgressTrack(ep, ssFolder, "", False, False)
                         If Not String.Equals(ssFolder, ep) Then
                             GetVulnerabilitiesACEListForDestructiveAccess(strServerName, ssFolder, blnHideIdenticalPermissons, strDomainName)
                         End If
@@ -419,11 +419,11 @@ Partial Public Class BuiltinReports
         Dim strGroupAccountInfo As String = String.Empty
         Dim ErrorInformation As String = String.Empty
         Try
-            strShareName = GetShareFolderNameFromUNCPath(bjj)
+            strShareName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strShareName = Path.GetFileName(strShareName)
             jo(strFolderpath, strFileSystemType)
-            If String.Equals(bjj, strFolderpath) Then
-                strSharefoldername = bjj
+            If String.Equals(strShareUNCPath, strFolderpath) Then
+                strSharefoldername = strShareUNCPath
                 strUserWithDomain = GetShareFolderNameFromUNCPath(strFolderpath)
                 strUserWithDomain = Path.GetFileName(strUserWithDomain)
             Else
@@ -446,7 +446,7 @@ Partial Public Class BuiltinReports
             Else
                 acRules = aclObjectSecurity.GetAccessRules(True, True, GetType(Security.Principal.SecurityIdentifier))
             End If
-            ir(aclObjectSecurity, strServerName, strFolderacRules)
+            GetFolderOwner(aclObjectSecurity, strServerName, strFolderacRules)
             ' In a non-interactive run the path is written before the database write, so the last
             ' path in the status file is the folder being worked on.
             If IsInteractive = "N" Then
@@ -455,10 +455,10 @@ Partial Public Class BuiltinReports
             End If
 
             'Fills the database
-            If SfZNmZ(MainTable, strServerName, strShareName, strUserWithDomain, strFolderpath, strFolderacRules, "", "", False) Then
+            If StoreFolderProperties(MainTable, strServerName, strShareName, strUserWithDomain, strFolderpath, strFolderacRules, "", "", False) Then
 
                 ' Only runs when the MainTable write returns True.
-                ns(strShareName, strUserWithDomain, strFolderpath, strServerName, strFolderacRules, strDomainName)
+                GetVulnerabilitiesForDestructiveAccess(strShareName, strUserWithDomain, strFolderpath, strServerName, strFolderacRules, strDomainName)
             End If
 
         Catch ex As Exception
@@ -470,7 +470,7 @@ Partial Public Class BuiltinReports
             End If
             If IncludeErrorDetails Then
                 If Not String.IsNullOrEmpty(ErrorInformation) Then
-                    If ADConnectionManager.BackEndDatabase = AppBackEndDatabase.SQLServer Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         ' The long-path message is shortened only for SQL Server, and only when it
                         ' matches this text exactly.
                         If ErrorInformation = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
@@ -494,8 +494,8 @@ Partial Public Class BuiltinReports
                     ' The error row goes to both tables, with the message appended to each text
                     ' column. The final True differs from the normal MainTable write, which passes
                     ' False.
-                    SfZNmZ(MainTable, strServerName, strShareName & " <" & ErrorInformation & "> ", strUserWithDomain & " <" & ErrorInformation & "> ", strFolderpath & " <" & ErrorInformation & "> ", strFolderacRules, "", strGroupAccountInfo, True)
-                    ni(MtFKiZ, strServerName, strShareName & " <" & ErrorInformation & "> ", strUserWithDomain & " <" & ErrorInformation & "> ", strFolderpath & " <" & ErrorInformation & "> ", strGroupAccountInfo, strUserType, strUserGroups, strApplyTo, strObjectType,
+                    StoreFolderProperties(MainTable, strServerName, strShareName & " <" & ErrorInformation & "> ", strUserWithDomain & " <" & ErrorInformation & "> ", strFolderpath & " <" & ErrorInformation & "> ", strFolderacRules, "", strGroupAccountInfo, True)
+                    StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, strServerName, strShareName & " <" & ErrorInformation & "> ", strUserWithDomain & " <" & ErrorInformation & "> ", strFolderpath & " <" & ErrorInformation & "> ", strGroupAccountInfo, strUserType, strUserGroups, strApplyTo, strObjectType,
                          "", "", "", "", "", "", strFileSystemType, True, "")
                 End If
             End If

@@ -68,6 +68,7 @@ Partial Public Class BuiltinReports
 
             For intIndex = 0 To varShareFoldersList.Length - 1
                 strSharePath = varShareFoldersList(intIndex)
+                strShareUNCPath = strSharePath
                 blnEnumLevel = varEnumShareFolderslevel(intIndex)
                 blnSubFolderLevel = varSubFolderlevelList(intIndex)
                 ' PNstQb receives the counters for every share before that share is processed.
@@ -171,11 +172,11 @@ Partial Public Class BuiltinReports
                         ' so OJLnm always receives Nothing for it.
                         If (fromServer) Then  'This part of code will be called only while scanning folders from Server.
 
-                            OJLnm(strPath, blnDomain, accessRule.IdentityReference.Value, accessRule.AccessControlType.ToString(), strGorUname, accountSid.Value, NTFSSecurityManagementSuiteCommon.mGlob.BoolToString(0), (strPermission + " *"), NTFSSecurityManagementSuiteCommon.mGlob.BoolToString(IsInheritedFileKT(strPath, accessRule)), objSid, inheritedFrom, strTable, , , lBatchno)
+                            OJLnm(strPath, blnDomain, accessRule.IdentityReference.Value, accessRule.AccessControlType.ToString(), strGorUname, accountSid.Value, BoolToString(0), (strPermission + " *"), BoolToString(IsInheritedFileKT(strPath, accessRule)), objSid, inheritedFrom, strTable, , , lBatchno)
 
                         Else  'This part of code will be called only while scanning folders from Explorer.
 
-                            OJLnm(strPath, blnDomain, accessRule.IdentityReference.Value, accessRule.AccessControlType.ToString(), strGorUname, accountSid.Value, NTFSSecurityManagementSuiteCommon.mGlob.BoolToString(0), (strPermission + " *"), NTFSSecurityManagementSuiteCommon.mGlob.BoolToString(IsInheritedFileKT(strPath, accessRule)), objSid, inheritedFrom, , , , lBatchno)
+                            OJLnm(strPath, blnDomain, accessRule.IdentityReference.Value, accessRule.AccessControlType.ToString(), strGorUname, accountSid.Value, BoolToString(0), (strPermission + " *"), BoolToString(IsInheritedFileKT(strPath, accessRule)), objSid, inheritedFrom, , , , lBatchno)
                         End If
                         ' Only the first matching rule is recorded, even if the account has
                         ' several entries on the file.
@@ -215,7 +216,7 @@ Partial Public Class BuiltinReports
                 ' database at CurrentPath(DatabaseName); any other value uses SQL Server. If
                 ' neither opens, nothing is written and nothing is logged.
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    blnOleDbOpened = mGlob.OpenOLEDBConnection(oledbConn, CurrentPath(DatabaseName))
+                    blnOleDbOpened = HfayH.HYMIw.OpenOLEDBConnection(oledbConn, CurrentPath(DatabaseName))
                 Else
                     blnSqlOpened = HfayH.HYMIw.OpenSQLConnection(sqlConn, ADConnectionManager.GetSQLDBName)
                 End If
@@ -224,7 +225,7 @@ Partial Public Class BuiltinReports
 
                     Dim memberInfo As GroupMemeberInfo
                     For Each memberInfo In gg
-                        If lv3iA() Then
+                        If KwjSK() Then
 
                             ' While eg has no rows, blnCached is never set and stays False, so
                             ' every member is resolved through GetMemberInformation.
@@ -252,13 +253,13 @@ Partial Public Class BuiltinReports
                                 For intRow = 0 To memberRows.Length - 1
                                     ' Cached rows hand their columns 2, 3 and 4 to CRpFLZ, so eg
                                     ' must keep those three columns at those positions.
-                                    CRpFLZ(memberRows(intRow).Item(2), memberRows(intRow).Item(3), memberRows(intRow).Item(4))
+                                    WriteGroupMembersToList(memberRows(intRow).Item(2), memberRows(intRow).Item(3), memberRows(intRow).Item(4))
                                 Next
                             Else
                                 norUMZ = memberInfo.strSidValue
 
                                 ef.Clear()
-                                GetMemberInformation(mGlob.ObjectType.ENTRY, memberInfo.strSidValue, memberInfo.ServerName)
+                                GetMemberInformation(mGlob.ObjectType.Group, memberInfo.strSidValue, memberInfo.ServerName)
                             End If
 
                             ' Writes one row per expanded member. An entry with nothing expanded
@@ -272,11 +273,11 @@ Partial Public Class BuiltinReports
                                     GroupName = memberItem.Members
                                     GroupType = memberItem.Type
                                     SubGroup = memberItem.SubGroup
-                                    HvlfW(oledbConn, sqlConn, MtFKiZ, memberInfo.ServerName, memberInfo.strShareName, memberInfo.strFolderName, memberInfo.strFolderPath, memberInfo.strSidValue, memberInfo.strPermission, "", "", memberInfo.strAccessType, GroupName, GroupType, SubGroup, False, "", memberInfo.strAccountType)
+                                    StoreFolderSecurity(oledbConn, sqlConn, MtFKiZ, memberInfo.ServerName, memberInfo.strShareName, memberInfo.strFolderName, memberInfo.strFolderPath, memberInfo.strSidValue, memberInfo.strPermission, "", "", memberInfo.strAccessType, GroupName, GroupType, SubGroup, False, "", memberInfo.strAccountType)
 
                                 Next
                             Else
-                                HvlfW(oledbConn, sqlConn, MtFKiZ, memberInfo.ServerName, memberInfo.strShareName, memberInfo.strFolderName, memberInfo.strFolderPath, memberInfo.strSidValue, memberInfo.strPermission, "", "", memberInfo.strAccessType, "", "", "", False, "", memberInfo.strAccountType)
+                                StoreFolderSecurity(oledbConn, sqlConn, MtFKiZ, memberInfo.ServerName, memberInfo.strShareName, memberInfo.strFolderName, memberInfo.strFolderPath, memberInfo.strSidValue, memberInfo.strPermission, "", "", memberInfo.strAccessType, "", "", "", False, "", memberInfo.strAccountType)
                             End If
 
                         End If
@@ -287,7 +288,7 @@ Partial Public Class BuiltinReports
 
                 If (blnOleDbOpened = True) Or (blnSqlOpened = True) Then
                     If ADConnectionManager.BackEndDatabase = 0 Then
-                        mGlob.CloseOLEDBConnection(oledbConn)
+                        HfayH.HYMIw.CloseOLEDBConnection(oledbConn)
 
                     Else
                         HfayH.HYMIw.CloseSQLConnection(sqlConn, False)
@@ -347,7 +348,7 @@ Partial Public Class BuiltinReports
             ' 8-core machine that is at most 8 items in gl and 8 waiting in gk. Once both are
             ' full, Post on gk returns False and SendAsync waits for room.
             gk = New BufferBlock(Of FolderPipeline.FolderWorkItem)(New DataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount})
-            gl = New ActionBlock(Of FolderPipeline.FolderWorkItem)(AddressOf ot, New ExecutionDataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
+            gl = New ActionBlock(Of FolderPipeline.FolderWorkItem)(AddressOf TraverseEffectivePermissionFolderDetails, New ExecutionDataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
             ' PropagateCompletion makes gl complete once gk has been completed and drained, which
             ' is what EffectiveFolderWaitAll awaits.
             gk.LinkTo(gl, New DataflowLinkOptions With {.PropagateCompletion = True})
@@ -382,14 +383,14 @@ Partial Public Class BuiltinReports
 
             Try
 
-                strShareFolderName = GetShareFolderNameFromUNCPath(bjj)
+                strShareFolderName = GetShareFolderNameFromUNCPath(strShareUNCPath)
                 strShareFolderName = Path.GetFileName(strShareFolderName)
 
-                ' For bjj itself, the folder name is its last path segment. For deeper folders,
+                ' For strShareUNCPath itself, the folder name is its last path segment. For deeper folders,
                 ' strParentFolder is the path without its last segment, with "\\" put back in
                 ' front.
-                If (String.Equals(bjj, strFolderPath)) Then
-                    strParentFolder = bjj
+                If (String.Equals(strShareUNCPath, strFolderPath)) Then
+                    strParentFolder = strShareUNCPath
                     strFolderName = GetShareFolderNameFromUNCPath(strFolderPath)
                     strFolderName = Path.GetFileName(strFolderName)
                 Else
@@ -411,7 +412,7 @@ Partial Public Class BuiltinReports
                 ' not read its permissions; that lands in the same catch.
                 folderSecurity = Directory.GetAccessControl(strFolderPath)
 
-                ir(folderSecurity, strServerName, strPermissionInfo)
+                GetFolderOwner(folderSecurity, strServerName, strPermissionInfo)
 
                 If (IsInteractive = "N") Then
                     ValidatorInfo.OpenStream.WriteLine(strFolderPath)
@@ -421,9 +422,9 @@ Partial Public Class BuiltinReports
                 ' When phlDmZ is False, the folder gets its own row through iv, and DjqHGZ runs
                 ' only if iv returns True. When phlDmZ is True and blnHideIdenticalPerms is set,
                 ' the folder gets no row at all.
-                If Not phlDmZ(strFolderPath) Then
-                    If iv(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", "", False) Then
-                        Call DjqHGZ(strShareFolderName, strFolderName, strFolderPath, strServerName, strPermissionInfo, StrDomainName)
+                If Not AllowOnlyNonsecurityAudit(strFolderPath) Then
+                    If StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", "", False) Then
+                        Call GetProcessUserAndGroupFromAceList(strShareFolderName, strFolderName, strFolderPath, strServerName, strPermissionInfo, StrDomainName)
                     End If
                 Else
 
@@ -440,29 +441,29 @@ Partial Public Class BuiltinReports
                         If (Not String.IsNullOrEmpty(ReportId)) Then
 
                             ' For Report224, rows are written only while iMWy is True. If it is
-                            ' False, GetSelectedAccountsFromDB is run for bjj and the flag is
+                            ' False, GetSelectedAccountsFromDB is run for strShareUNCPath and the flag is
                             ' checked once more. The report id comparison ignores case.
                             If String.Equals(ReportId, "Report224", StringComparison.InvariantCultureIgnoreCase) Then
 
                                 If (iMWy = True) Then
-                                    iv(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
-                                    HvlfW(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
+                                    StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
+                                    StoreFolderSecurity(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
                                 Else
-                                    GetSelectedAccountsFromDB(ReportId, bjj, MainTable, MtFKiZ)
+                                    GetSelectedAccountsFromDB(ReportId, strShareUNCPath, MainTable, MtFKiZ)
                                     If (iMWy = True) Then
-                                        iv(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
-                                        HvlfW(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
+                                        StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
+                                        StoreFolderSecurity(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
 
                                     End If
                                 End If
                             Else
-                                iv(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
-                                HvlfW(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
+                                StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
+                                StoreFolderSecurity(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
                             End If
                         Else
 
-                            iv(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
-                            HvlfW(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
+                            StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
+                            StoreFolderSecurity(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
 
                         End If
 
@@ -511,11 +512,11 @@ Partial Public Class BuiltinReports
 
             Try
 
-                strShareFolderName = GetShareFolderNameFromUNCPath(bjj)
+                strShareFolderName = GetShareFolderNameFromUNCPath(strShareUNCPath)
                 strShareFolderName = Path.GetFileName(strShareFolderName)
 
-                If (String.Equals(bjj, strFolderPath)) Then
-                    strParentFolder = bjj
+                If (String.Equals(strShareUNCPath, strFolderPath)) Then
+                    strParentFolder = strShareUNCPath
                     strFolderName = GetShareFolderNameFromUNCPath(strFolderPath)
                     strFolderName = Path.GetFileName(strFolderName)
                 Else
@@ -532,16 +533,16 @@ Partial Public Class BuiltinReports
 
                 folderSecurity = Directory.GetAccessControl(strFolderPath)
 
-                ir(folderSecurity, strServerName, strPermissionInfo)
+                GetFolderOwner(folderSecurity, strServerName, strPermissionInfo)
 
                 If (IsInteractive = "N") Then
                     ValidatorInfo.OpenStream.WriteLine(strFolderPath)
                     WriteToStatusFile(ValidatorInfo, strFolderPath)
                 End If
 
-                If Not phlDmZ(strFolderPath) Then
-                    If iv(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", "", False) Then
-                        Call DjqHGZ(strShareFolderName, strFolderName, strFolderPath, strServerName, strPermissionInfo, StrDomainName)
+                If Not AllowOnlyNonsecurityAudit(strFolderPath) Then
+                    If StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", "", False) Then
+                        Call GetProcessUserAndGroupFromAceList(strShareFolderName, strFolderName, strFolderPath, strServerName, strPermissionInfo, StrDomainName)
                     End If
                 Else
 
@@ -557,24 +558,24 @@ Partial Public Class BuiltinReports
                             If String.Equals(ReportId, "Report224", StringComparison.InvariantCultureIgnoreCase) Then
 
                                 If (iMWy = True) Then
-                                    iv(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
-                                    HvlfW(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
+                                    StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
+                                    StoreFolderSecurity(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
                                 Else
-                                    GetSelectedAccountsFromDB(ReportId, bjj, MainTable, MtFKiZ)
+                                    GetSelectedAccountsFromDB(ReportId, strShareUNCPath, MainTable, MtFKiZ)
                                     If (iMWy = True) Then
-                                        iv(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
-                                        HvlfW(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
+                                        StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
+                                        StoreFolderSecurity(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
 
                                     End If
                                 End If
                             Else
-                                iv(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
-                                HvlfW(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
+                                StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
+                                StoreFolderSecurity(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
                             End If
                         Else
 
-                            iv(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
-                            HvlfW(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
+                            StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
+                            StoreFolderSecurity(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
 
                         End If
 
@@ -954,7 +955,7 @@ Partial Public Class BuiltinReports
             gm = New BufferBlock(Of FolderPipeline.FolderWorkItem)(New DataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount})
             ' Same bounds as the folder pipeline: at most Environment.ProcessorCount items running
             ' in gn and as many again waiting in gm.
-            gn = New ActionBlock(Of FolderPipeline.FolderWorkItem)(AddressOf ou, New ExecutionDataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
+            gn = New ActionBlock(Of FolderPipeline.FolderWorkItem)(AddressOf TraverseEffectiveFileDetails, New ExecutionDataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
             gm.LinkTo(gn, New DataflowLinkOptions With {.PropagateCompletion = True})
 
         Catch ex As Exception
@@ -971,7 +972,7 @@ Partial Public Class BuiltinReports
         Try
             If Not IsNothing(folderItem) Then
 
-                hv(folderItem.ServerName, folderItem.FolderName, folderItem.blnHidePerm, folderItem.DomainName)
+                TraversalEffectiveFileAsync(folderItem.ServerName, folderItem.FolderName, folderItem.blnHidePerm, folderItem.DomainName)
 
             End If
         Catch ex As Exception
@@ -997,11 +998,11 @@ Partial Public Class BuiltinReports
 
             Try
 
-                strShareFolderName = GetShareFolderNameFromUNCPath(bjj)
+                strShareFolderName = GetShareFolderNameFromUNCPath(strShareUNCPath)
                 strShareFolderName = Path.GetFileName(strShareFolderName)
 
-                If (String.Equals(bjj, strFolderPath)) Then
-                    strParentFolder = bjj
+                If (String.Equals(strShareUNCPath, strFolderPath)) Then
+                    strParentFolder = strShareUNCPath
                     strFolderName = GetShareFolderNameFromUNCPath(strFolderPath)
                     strFolderName = Path.GetFileName(strFolderName)
                 Else
@@ -1015,7 +1016,7 @@ Partial Public Class BuiltinReports
                 folderSecurity = Directory.GetAccessControl(strFolderPath)
 
 
-                ir(folderSecurity, strServerName, strPermissionInfo)
+                GetFolderOwner(folderSecurity, strServerName, strPermissionInfo)
 
 
             Catch ex As Exception
@@ -1065,6 +1066,7 @@ Partial Public Class BuiltinReports
 
             For intIndex = 0 To varShareFoldersList.Length - 1
                 strSharePath = varShareFoldersList(intIndex)
+                strShareUNCPath = strSharePath
                 blnEnumLevel = varEnumShareFolderslevel(intIndex)
                 blnSubFolderLevel = varSubFolderlevelList(intIndex)
 
@@ -1161,11 +1163,11 @@ Partial Public Class BuiltinReports
                         ' always Nothing here.
                         If (fromServer) Then  'This part of code will be called only while scanning folders from Server.
 
-                            OJLnm(strPath, blnDomain, accessRule.IdentityReference.Value, accessRule.AccessControlType.ToString(), strGorUname, accountSid.Value, NTFSSecurityManagementSuiteCommon.mGlob.BoolToString(0), (strPermission + " *"), NTFSSecurityManagementSuiteCommon.mGlob.BoolToString(IsInheritedFileKT(strPath, accessRule)), objSid, inheritedFrom, strTable, , , lBatchno)
+                            OJLnm(strPath, blnDomain, accessRule.IdentityReference.Value, accessRule.AccessControlType.ToString(), strGorUname, accountSid.Value, BoolToString(0), (strPermission + " *"), BoolToString(IsInheritedFileKT(strPath, accessRule)), objSid, inheritedFrom, strTable, , , lBatchno)
 
                         Else  'This part of code will be called only while scanning folders from Explorer.
 
-                            OJLnm(strPath, blnDomain, accessRule.IdentityReference.Value, accessRule.AccessControlType.ToString(), strGorUname, accountSid.Value, NTFSSecurityManagementSuiteCommon.mGlob.BoolToString(0), (strPermission + " *"), NTFSSecurityManagementSuiteCommon.mGlob.BoolToString(IsInheritedFileKT(strPath, accessRule)), objSid, inheritedFrom, , , , lBatchno)
+                            OJLnm(strPath, blnDomain, accessRule.IdentityReference.Value, accessRule.AccessControlType.ToString(), strGorUname, accountSid.Value, BoolToString(0), (strPermission + " *"), BoolToString(IsInheritedFileKT(strPath, accessRule)), objSid, inheritedFrom, , , , lBatchno)
 
                         End If
                         Exit For
@@ -1202,7 +1204,7 @@ Partial Public Class BuiltinReports
                 Dim blnCached As Boolean = False
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    blnOleDbOpened = mGlob.OpenOLEDBConnection(oledbConn, CurrentPath(DatabaseName))
+                    blnOleDbOpened = HfayH.HYMIw.OpenOLEDBConnection(oledbConn, CurrentPath(DatabaseName))
                 Else
                     blnSqlOpened = HfayH.HYMIw.OpenSQLConnection(sqlConn, ADConnectionManager.GetSQLDBName)
                 End If
@@ -1211,7 +1213,7 @@ Partial Public Class BuiltinReports
 
                     Dim memberInfo As GroupMemeberInfo
                     For Each memberInfo In gg
-                        If lv3iA() Then
+                        If KwjSK() Then
 
                             If (eg.Rows.Count > 0) Then
                                 ' Single quotes are doubled for the DataTable.Select literal, as
@@ -1230,13 +1232,13 @@ Partial Public Class BuiltinReports
                                 ef.Clear()
                                 Dim intRow As Integer
                                 For intRow = 0 To memberRows.Length - 1
-                                    CRpFLZ(memberRows(intRow).Item(2), memberRows(intRow).Item(3), memberRows(intRow).Item(4))
+                                    WriteGroupMembersToList(memberRows(intRow).Item(2), memberRows(intRow).Item(3), memberRows(intRow).Item(4))
                                 Next
                             Else
                                 norUMZ = memberInfo.strSidValue
 
                                 ef.Clear()
-                                GetMemberInformation(mGlob.ObjectType.ENTRY, memberInfo.strSidValue, memberInfo.ServerName)
+                                GetMemberInformation(mGlob.ObjectType.Group, memberInfo.strSidValue, memberInfo.ServerName)
                             End If
 
                             If (ef.Count > 0) Then
@@ -1244,11 +1246,11 @@ Partial Public Class BuiltinReports
                                     GroupName = memberItem.Members
                                     GroupType = memberItem.Type
                                     SubGroup = memberItem.SubGroup
-                                    jl(oledbConn, sqlConn, MtFKiZ, memberInfo.ServerName, memberInfo.strShareName, memberInfo.strFolderName, memberInfo.strFolderPath, memberInfo.strSidValue, memberInfo.strPermission, "", "", memberInfo.strAccessType, GroupName, GroupType, SubGroup, False, memberInfo.strAccountType)
+                                    StoreFolderSecurity(oledbConn, sqlConn, MtFKiZ, memberInfo.ServerName, memberInfo.strShareName, memberInfo.strFolderName, memberInfo.strFolderPath, memberInfo.strSidValue, memberInfo.strPermission, "", "", memberInfo.strAccessType, GroupName, GroupType, SubGroup, False, memberInfo.strAccountType)
 
                                 Next
                             Else
-                                jl(oledbConn, sqlConn, MtFKiZ, memberInfo.ServerName, memberInfo.strShareName, memberInfo.strFolderName, memberInfo.strFolderPath, memberInfo.strSidValue, memberInfo.strPermission, "", "", memberInfo.strAccessType, "", "", "", False, memberInfo.strAccountType)
+                                StoreFolderSecurity(oledbConn, sqlConn, MtFKiZ, memberInfo.ServerName, memberInfo.strShareName, memberInfo.strFolderName, memberInfo.strFolderPath, memberInfo.strSidValue, memberInfo.strPermission, "", "", memberInfo.strAccessType, "", "", "", False, memberInfo.strAccountType)
                             End If
 
                         End If
@@ -1259,7 +1261,7 @@ Partial Public Class BuiltinReports
 
                 If (blnOleDbOpened = True) Or (blnSqlOpened = True) Then
                     If ADConnectionManager.BackEndDatabase = 0 Then
-                        mGlob.CloseOLEDBConnection(oledbConn)
+                        HfayH.HYMIw.CloseOLEDBConnection(oledbConn)
 
                     Else
                         HfayH.HYMIw.CloseSQLConnection(sqlConn, False)

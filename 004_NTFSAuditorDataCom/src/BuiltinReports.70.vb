@@ -37,14 +37,14 @@ Partial Public Class BuiltinReports
         strPath = String.Empty
         Dim pstrServerName As String = String.Empty
         Try
-            ' The share name comes from bjj, so it does not change with strFolderPath.
-            pstrShareName = GetShareFolderNameFromUNCPath(bjj)
+            ' The share name comes from strShareUNCPath, so it does not change with strFolderPath.
+            pstrShareName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             pstrShareName = System.IO.Path.GetFileName(pstrShareName)
             jo(strFolderPath, strFolderLevel)
-            ' The share root keeps bjj as its object path. A deeper folder uses the parent of what
+            ' The share root keeps strShareUNCPath as its object path. A deeper folder uses the parent of what
             ' GetShareFolderNameFromUNCPath returns, with \\ in front.
-            If String.Equals(bjj, strFolderPath) Then
-                strObjectPath = bjj
+            If String.Equals(strShareUNCPath, strFolderPath) Then
+                strObjectPath = strShareUNCPath
                 strServer = GetShareFolderNameFromUNCPath(strFolderPath)
                 strServer = System.IO.Path.GetFileName(strServer)
 
@@ -71,14 +71,14 @@ Partial Public Class BuiltinReports
             Else
                 aclList = ksecurity.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
             End If
-            ir(ksecurity, strServerName, strPath)
+            GetFolderOwner(ksecurity, strServerName, strPath)
             ' Progress goes to the stream and status file only when IsInteractive is exactly "N".
             If (Me.IsInteractive = "N") Then
                 ValidatorInfo.OpenStream.WriteLine(strFolderPath)
                 WriteToStatusFile(Me.ValidatorInfo, strFolderPath)
             End If
             ' RBpCXZ runs only when SfZNmZ returns True.
-            If SfZNmZ(Me.MainTable, strServerName, pstrShareName, strServer, strFolderPath, strPath, "", "", False) Then
+            If StoreFolderProperties(Me.MainTable, strServerName, pstrShareName, strServer, strFolderPath, strPath, "", "", False) Then
                 RBpCXZ(pstrShareName, strServer, strFolderPath, strServerName, strPath, strDomainName)
             End If
         Catch Ex As Exception
@@ -92,7 +92,7 @@ Partial Public Class BuiltinReports
             If IncludeErrorDetails Then
 
                 If Not String.IsNullOrEmpty(vError) Then
-                    If ADConnectionManager.BackEndDatabase = DatabaseType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ' Matched on the exact English message text; any other wording is kept in
                         ' full.
                         If vError = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
@@ -120,7 +120,7 @@ Partial Public Class BuiltinReports
 
                     ' This is the same call as the success path, but with the error text appended
                     ' and True as the last argument. Its result is not checked.
-                    SfZNmZ(Me.MainTable, strServerName, pstrShareName & " <" & vError & "> ", strServer & " <" & vError & "> ", strFolderPath & " <" & vError & "> ", strPath, "", FileGroup, True)
+                    StoreFolderProperties(Me.MainTable, strServerName, pstrShareName & " <" & vError & "> ", strServer & " <" & vError & "> ", strFolderPath & " <" & vError & "> ", strPath, "", FileGroup, True)
 
                     ' Brackets are required because Of is a reserved word in Visual Basic. MtFKiZ
                     ' holds strTableName2 from VulnerabilitiesSharesForNestedGroupMembers.
@@ -197,8 +197,8 @@ Partial Public Class BuiltinReports
 
                 ' This cast holds only because GetAccessRules above asks for SecurityIdentifier;
                 ' requesting NTAccount there would make it throw.
-                iw(CType(access.IdentityReference, System.Security.Principal.SecurityIdentifier), pstrServerName, strAccount, strAccountType, "")
-                strFullAccess = ix(access.FileSystemRights)
+                TranslateAccountSid(CType(access.IdentityReference, System.Security.Principal.SecurityIdentifier), pstrServerName, strAccount, strAccountType, "")
+                strFullAccess = InterpretAccessMask(access.FileSystemRights)
                 fsValue = strFullAccess
                 If access.AccessControlType = AccessControlType.Allow Then
                     If strAccountType = "Alias" Or strAccountType = "Group" Then
@@ -488,7 +488,7 @@ Partial Public Class BuiltinReports
                     objGroupSID1 = New System.Security.Principal.SecurityIdentifier(strGroupSID)
                     ' The fourth argument receives the account type here, as in the ACL loop,
                     ' which is why the Select below tests type strings.
-                    iw(objGroupSID1, strServerName, strAceAccount, strAceAccountDomain, "")
+                    TranslateAccountSid(objGroupSID1, strServerName, strAceAccount, strAceAccountDomain, "")
 
 
                     ' Unresolved accounts are only logged. The name comparison below then fails
@@ -649,7 +649,7 @@ Partial Public Class BuiltinReports
             If Not String.IsNullOrEmpty(strDomainName) Then
 
                 If blnSameDomain = False Then
-                    AssignedDomainController = ahSrJ(strDomainName, strOWnerSid, objOwnerSID, blnFileGroup, objOwnerSID1, blnIsError, objAuthType, objServer)
+                    AssignedDomainController = GetDomainController(strDomainName, strOWnerSid, objOwnerSID, blnFileGroup, objOwnerSID1, blnIsError, objAuthType, objServer)
                     ' Visual Basic compares Nothing equal to String.Empty here, so a Nothing
                     ' result is logged too.
                     If AssignedDomainController = String.Empty Then
@@ -660,8 +660,8 @@ Partial Public Class BuiltinReports
             ' The share root is reported first. The loops below skip an entry equal to ep so it is
             ' not reported twice. The match is ordinal and case-sensitive, so the root under
             ' different casing would be processed again.
-            il(ep, ep, String.Empty, False, False)
-            nx(strServerName, ep, blnHideIdenticalPermissions, strDomainName)
+            ShowDetailedProgressTrack(ep, ep, String.Empty, False, False)
+            nv(strServerName, ep, blnHideIdenticalPermissions, strDomainName)
 
             If IncludeFile Then
                 ' blnFolderLevel with level 0 and IncludeLeaf off takes only the root level. A
@@ -682,9 +682,9 @@ Partial Public Class BuiltinReports
                             Me.fsTfN = True
                             Return
                         End If
-                        il(ep, strFilePath, String.Empty, False, False)
+                        ShowDetailedProgressTrack(ep, strFilePath, String.Empty, False, False)
                         If Not String.Equals(strFilePath, ep) Then
-                            nx(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
+                            nv(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
                         End If
 
 
@@ -694,13 +694,13 @@ Partial Public Class BuiltinReports
                     If lngSubFolderLevel <> 0 Or IncludeLeaf Then
 
                         If IncludeUpto Then
-                            oo(strFolderPath, 0, lstFilesCollection)
+                            ProcessSVFoldersUptoNLevels(strFolderPath, 0, lstFilesCollection)
                         ElseIf IncludeOnlyon Then
-                            om(strFolderPath, 0, lstFilesCollection)
+                            ProcessSVFoldersOnlyNLevels(strFolderPath, 0, lstFilesCollection)
                         ElseIf IncludeAfter Then
-                            ol(strFolderPath, 0, lstFilesCollection)
+                            ProcessSVFolderAfterNLevles(strFolderPath, 0, lstFilesCollection)
                         ElseIf IncludeLeaf Then
-                            yYYSR(strFolderPath, lstFilesCollection)
+                            ProcessSVFolderLeafNLevels(strFolderPath, lstFilesCollection)
 
                         End If
 
@@ -710,9 +710,9 @@ Partial Public Class BuiltinReports
                                 Me.fsTfN = True
                                 Return
                             End If
-                            il(ep, strFilePath, String.Empty, False, False)
+                            ShowDetailedProgressTrack(ep, strFilePath, String.Empty, False, False)
                             If Not String.Equals(strFilePath, ep) Then
-                                nx(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
+                                nv(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
                             End If
                         Next
 
@@ -729,9 +729,9 @@ Partial Public Class BuiltinReports
                             Me.fsTfN = True
                             Return
                         End If
-                        il(ep, strFilePath, String.Empty, False, False)
+                        ShowDetailedProgressTrack(ep, strFilePath, String.Empty, False, False)
                         If Not String.Equals(strFilePath, ep) Then
-                            nx(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
+                            nv(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
                         End If
 
                     Next
@@ -742,14 +742,14 @@ Partial Public Class BuiltinReports
                     If lngSubFolderLevel <> 0 Or IncludeLeaf Then
 
                         If IncludeUpto Then
-                            oo(strFolderPath, 0, lstFilesCollection)
+                            ProcessSVFoldersUptoNLevels(strFolderPath, 0, lstFilesCollection)
                         ElseIf IncludeOnlyon Then
-                            om(strFolderPath, 0, lstFilesCollection)
+                            ProcessSVFoldersOnlyNLevels(strFolderPath, 0, lstFilesCollection)
                         ElseIf IncludeAfter Then
-                            ol(strFolderPath, 0, lstFilesCollection)
+                            ProcessSVFolderAfterNLevles(strFolderPath, 0, lstFilesCollection)
 
                         ElseIf IncludeLeaf Then
-                            yYYSR(strFolderPath, lstFilesCollection)
+                            ProcessSVFolderLeafNLevels(strFolderPath, lstFilesCollection)
                         End If
                         ' This check runs once before the loop, unlike the branches above. A stop
                         ' request made during the loop takes effect only after every collected
@@ -759,9 +759,9 @@ Partial Public Class BuiltinReports
                             Return
                         End If
                         For Each strFilePath As String In lstFilesCollection
-                            il(ep, strFilePath, String.Empty, False, False)
+                            ShowDetailedProgressTrack(ep, strFilePath, String.Empty, False, False)
                             If Not String.Equals(strFilePath, ep) Then
-                                nx(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
+                                nv(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
                             End If
                         Next
 

@@ -42,7 +42,7 @@ Partial Public Class BuiltinReports
         Try
             ' Evaluated once per folder before any account is processed. strAllAccountsSType is
             ' then passed unchanged to every row of this folder.
-            ExtractEffectiveAllsHeavAccess(Path, strAllAccountsSType)
+            GetInitialPath(Path, strAllAccountsSType)
             For Each sSID As String In Accounts.Keys
                 strAllowIsInher = String.Empty
                 strdenyInher = String.Empty
@@ -58,22 +58,22 @@ Partial Public Class BuiltinReports
                     ur.TryGetValue(sSID & "$AllowNI", strAllowIsNotInher)
                     ur.TryGetValue(sSID & "$DenyNI", strdenyNotInher)
 
-                    strAllowIsInher = FilterOut(strAllowIsInher)
-                    strdenyInher = FilterOut(strdenyInher)
-                    strAllowIsNotInher = FilterOut(strAllowIsNotInher)
-                    strdenyNotInher = FilterOut(strdenyNotInher)
+                    strAllowIsInher = RemoveDuplicatePermissions(strAllowIsInher)
+                    strdenyInher = RemoveDuplicatePermissions(strdenyInher)
+                    strAllowIsNotInher = RemoveDuplicatePermissions(strAllowIsNotInher)
+                    strdenyNotInher = RemoveDuplicatePermissions(strdenyNotInher)
 
                     ' Order matters here. The inherited deny is applied to the inherited allow
                     ' alone, and the explicit allow is appended only afterwards. The explicit deny
                     ' is applied last to the combined list, so an explicit allow never passes
                     ' through the inherited deny step.
-                    AllowMinusDeny(strAllowIsInher, strdenyInher, strSumAllow)
+                    ComputeEffectivePermissions(strAllowIsInher, strdenyInher, strSumAllow)
                     strAllowIsNotInher = strAllowIsNotInher & strSumAllow
-                    AllowMinusDeny(strAllowIsNotInher, strdenyNotInher, strCombinedAllow)
-                    strCombinedAllow = FilterOut(strCombinedAllow)
+                    ComputeEffectivePermissions(strAllowIsNotInher, strdenyNotInher, strCombinedAllow)
+                    strCombinedAllow = RemoveDuplicatePermissions(strCombinedAllow)
                     strSumAllow = ""
                     strSumAllow = strSumAllow & strCombinedAllow
-                    strSumAllow = FilterOut(strSumAllow)
+                    strSumAllow = RemoveDuplicatePermissions(strSumAllow)
 
                     ' A key that is not a valid SID string makes this constructor throw. The catch
                     ' is outside the loop, so every remaining account for this folder is then
@@ -83,7 +83,7 @@ Partial Public Class BuiltinReports
 
                     strMemberName = String.Empty
                     sidMemberType = String.Empty
-                    GetMemberNameAndType(sidMember, AssignedServerName, strMemberName, sidMemberType, "")
+                    TranslateAccountSid(sidMember, AssignedServerName, strMemberName, sidMemberType, "")
                     ' Cleared for every account, so member records of a previous group never
                     ' attach to another account's rows.
                     ef.Clear()
@@ -148,12 +148,12 @@ Partial Public Class BuiltinReports
                                 ' MemberType and SubGroupMembers only while eg's first five
                                 ' columns are added in the order above. Adding or reordering a
                                 ' column before them changes what is passed here.
-                                AddStoredGroupMember(totalRow(j)(2), totalRow(j)(3), totalRow(j)(4))
+                                WriteGroupMembersToList(totalRow(j)(2), totalRow(j)(3), totalRow(j)(4))
                             Next
                         Else
                             norUMZ = strMemberName
                             ef.Clear()
-                            GetMemberInformation(ObjectType.Person, strMemberName, AssignedServerName)
+                            GetMemberInformation(ObjectType.User, strMemberName, AssignedServerName)
                         End If
                     End If
                     ' Only "User" accounts get the administrator and current-user additions;
@@ -174,13 +174,13 @@ Partial Public Class BuiltinReports
                             strSumAllow = strSumAllow & "Read Permissions" & "#" & "Change Permissions" & "#"
                         End If
                     End If
-                    strSumAllow = FilterOut(strSumAllow)
+                    strSumAllow = RemoveDuplicatePermissions(strSumAllow)
                     ' A trailing "#" leaves an empty last element, and empty entries are skipped.
                     ' For example, "Read Permissions#Change Permissions#" becomes "Read
                     ' Permissions " and "Change Permissions ", each on its own CRLF-terminated
                     ' line.
                     varTempSTr = Split(strSumAllow, "#")
-                    If Not ValidateArrayIsEmpty(varTempSTr) Then
+                    If Not IsArrayEmpty(varTempSTr) Then
                         For intLoopIndex As Integer = 0 To varTempSTr.Length - 1
                             If Not String.IsNullOrEmpty(varTempSTr(intLoopIndex)) Then
                                 If Not String.IsNullOrEmpty(strGroup.ToString()) Then
@@ -191,20 +191,20 @@ Partial Public Class BuiltinReports
                             End If
                         Next
                     End If
-                    If ExtractEffectiveAndHeavAccess(varTempSTr) Then
+                    If IsFullControlPermission(varTempSTr) Then
                     End If
                     ' One row is written per member record in ef, or a single row with empty
                     ' member fields when ef is empty.
-                    If ValidateArrayIsEmpty(varTempSTr) Then
+                    If IsArrayEmpty(varTempSTr) Then
                         If ef.Count > 0 Then
                             For Each colRecord As Object In ef
                                 dyMem = colRecord.Members
                                 dyMemType = colRecord.Type
                                 Subgr = colRecord.SubGroup
-                                StoreFolderObjectDifferentPermissionsFromParentFolder(MtFKiZ, AssignedServerName, ShareFolder, parent, Path, strMemberName, "Full control", "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
+                                [Of](MtFKiZ, AssignedServerName, ShareFolder, parent, Path, strMemberName, "Full control", "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
                             Next
                         Else
-                            StoreFolderObjectDifferentPermissionsFromParentFolder(MtFKiZ, AssignedServerName, ShareFolder, parent, Path, strMemberName, "Full control", "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
+                            [Of](MtFKiZ, AssignedServerName, ShareFolder, parent, Path, strMemberName, "Full control", "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
                         End If
                     Else
                         If ef.Count > 0 Then
@@ -212,10 +212,10 @@ Partial Public Class BuiltinReports
                                 dyMem = colRecord.Members
                                 dyMemType = colRecord.Type
                                 Subgr = colRecord.SubGroup
-                                StoreFolderObjectDifferentPermissionsFromParentFolder(MtFKiZ, AssignedServerName, ShareFolder, parent, Path, strMemberName, strGroup.ToString(), "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
+                                [Of](MtFKiZ, AssignedServerName, ShareFolder, parent, Path, strMemberName, strGroup.ToString(), "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
                             Next
                         Else
-                            StoreFolderObjectDifferentPermissionsFromParentFolder(MtFKiZ, AssignedServerName, ShareFolder, parent, Path, strMemberName, strGroup.ToString(), "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
+                            [Of](MtFKiZ, AssignedServerName, ShareFolder, parent, Path, strMemberName, strGroup.ToString(), "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
                         End If
                     End If
                 End If
@@ -245,7 +245,7 @@ Partial Public Class BuiltinReports
 
         Try
 
-            ConvertDeniedPermissionstoOriginalVaue(strPath, strDBName, blndenied)
+            GetLocationPath(strPath, strDBName, blndenied)
 
             strMainQuery = "SELECT * FROM [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName() & "].dbo." & strDataTable & " Where 1=2"
 
@@ -361,7 +361,7 @@ Partial Public Class BuiltinReports
                     WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "GetVulnerabilitiesSubFolderForDifferentPermissionsFromParentFolder")
                 End If
             End If
-            GetFolderInheritance(ep, ep, "", False, False)
+            ShowDetailedProgressTrack(ep, ep, "", False, False)
             GetFolderObjectDifferentPermissionsFromParentFolder(strSearchContainerPath, ep, blnHideIdenticalPermissons, strDomain)
 
             'Check whether subfolder are wanted and recurse if necessary.
@@ -379,7 +379,7 @@ Partial Public Class BuiltinReports
                             fsTfN = True
                             Exit Sub
                         End If
-                        GetFolderInheritance(ep, strSubDir, "", False, False)
+                        ShowDetailedProgressTrack(ep, strSubDir, "", False, False)
                         ' String.Equals is ordinal and case-sensitive. The root, already scanned
                         ' before the loop, is skipped only when the traversal returns it spelled
                         ' exactly as ep.
@@ -389,20 +389,20 @@ Partial Public Class BuiltinReports
                     Next
                 ElseIf Not lngSubFolderlevel = 0 Or IncludeLeaf Then
                     If IncludeUpto Then
-                        ChildObjectUpto(ShareFolder, 0, strSubDirs)
+                        ProcessSVFoldersUptoNLevels(ShareFolder, 0, strSubDirs)
                     ElseIf IncludeOnlyon Then
-                        ChildObjectOnSpecifiedLevel(ShareFolder, 0, strSubDirs)
+                        ProcessSVFoldersOnlyNLevels(ShareFolder, 0, strSubDirs)
                     ElseIf IncludeAfter Then
-                        ChildObjectAfterSpecifiedLevel(ShareFolder, 0, strSubDirs)
+                        ProcessSVFolderAfterNLevles(ShareFolder, 0, strSubDirs)
                     ElseIf IncludeLeaf Then
-                        ChildObjectOnLeafNode(ShareFolder, strSubDirs)
+                        ProcessSVFolderLeafNLevels(ShareFolder, strSubDirs)
                     End If
                     For Each strSubDir1 In strSubDirs
                         If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) = True Then
                             fsTfN = True
                             Exit Sub
                         End If
-                        GetFolderInheritance(ep, strSubDir1, "", False, False)
+                        ShowDetailedProgressTrack(ep, strSubDir1, "", False, False)
                         If Not String.Equals(strSubDir1, ep) Then
                             GetFolderObjectDifferentPermissionsFromParentFolder(strSearchContainerPath, strSubDir1, blnHideIdenticalPermissons, strDomain)
                         End If
@@ -418,27 +418,27 @@ Partial Public Class BuiltinReports
                             fsTfN = True
                             Exit Sub
                         End If
-                        GetFolderInheritance(ep, strSubDir, "", False, False)
+                        ShowDetailedProgressTrack(ep, strSubDir, "", False, False)
                         If Not String.Equals(strSubDir, ep) Then
                             GetFolderObjectDifferentPermissionsFromParentFolder(strSearchContainerPath, strSubDir, blnHideIdenticalPermissons, strDomain)
                         End If
                     Next
                 ElseIf Not lngSubFolderlevel = 0 Or IncludeLeaf Then
                     If IncludeUpto Then
-                        ChildObjectUpto(ShareFolder, 0, strSubDirs)
+                        ProcessSVFoldersUptoNLevels(ShareFolder, 0, strSubDirs)
                     ElseIf IncludeOnlyon Then
-                        ChildObjectOnSpecifiedLevel(ShareFolder, 0, strSubDirs)
+                        ProcessSVFoldersOnlyNLevels(ShareFolder, 0, strSubDirs)
                     ElseIf IncludeAfter Then
-                        ChildObjectAfterSpecifiedLevel(ShareFolder, 0, strSubDirs)
+                        ProcessSVFolderAfterNLevles(ShareFolder, 0, strSubDirs)
                     ElseIf IncludeLeaf Then
-                        ChildObjectOnLeafNode(ShareFolder, strSubDirs)
+                        ProcessSVFolderLeafNLevels(ShareFolder, strSubDirs)
                     End If
                     For Each strSubDir1 In strSubDirs
                         If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) = True Then
                             fsTfN = True
                             Exit Sub
                         End If
-                        GetFolderInheritance(ep, strSubDir1, "", False, False)
+                        ShowDetailedProgressTrack(ep, strSubDir1, "", False, False)
                         If Not String.Equals(strSubDir1, ep) Then
                             GetFolderObjectDifferentPermissionsFromParentFolder(strSearchContainerPath, strSubDir1, blnHideIdenticalPermissons, strDomain)
                         End If
@@ -478,11 +478,11 @@ Partial Public Class BuiltinReports
         Dim convertedDenieAces As String = String.Empty
         Dim strNotInHeritedDeniedAces As String = String.Empty
         Try
-            strFolderName = GetShareFolderNameFromUNCPath(bjj)
+            strFolderName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strFolderName = System.IO.Path.GetFileName(strFolderName)
 
-            If String.Equals(bjj, Path) Then
-                strParent = bjj
+            If String.Equals(strShareUNCPath, Path) Then
+                strParent = strShareUNCPath
                 strShareFolder1 = GetShareFolderNameFromUNCPath(Path)
                 strShareFolder1 = System.IO.Path.GetFileName(strShareFolder1)
             Else
@@ -508,7 +508,7 @@ Partial Public Class BuiltinReports
             Else
                 col2 = dir2.GetAccessRules(True, True, GetType(SecurityIdentifier))
             End If
-            GetIsFolderInherited(dir2, ShareFolder, convertedACEs)
+            GetFolderOwner(dir2, ShareFolder, convertedACEs)
             ' Non-interactive runs write each folder path to the open stream and the status file
             ' before the folder is stored.
             If IsInteractive = "N" Then
@@ -519,8 +519,8 @@ Partial Public Class BuiltinReports
             If ValidateIsItemSkipped(Path) = False Then
                 ' Effective permissions are stored only after the folder row was written
                 ' successfully. Skipped paths get neither.
-                If StoreFolderSecurityForVulnerabilitiesSQL(MainTable, ShareFolder, strFolderName, strShareFolder1, Path, convertedACEs, "", "", False) Then
-                    StoreEffectivePermissionsForThreatSharesandFoldersSQL(strFolderName, strShareFolder1, Path, ShareFolder, convertedACEs, LblDomain)
+                If StoreFolderProperties(MainTable, ShareFolder, strFolderName, strShareFolder1, Path, convertedACEs, "", "", False) Then
+                    GetProcessUserAndGroupFromAceList(strFolderName, strShareFolder1, Path, ShareFolder, convertedACEs, LblDomain)
 
                 End If
             End If
@@ -541,7 +541,7 @@ Partial Public Class BuiltinReports
                 ' the error text is appended, so the stored values can still be longer. For
                 ' example, a 250-character path keeps its first 170 characters followed by "
                 ' <message> ".
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = ADTable.AccessTable Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     If strErrorDescription = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
                         strErrorDescription = "The specified path, file name, or both are too long."
@@ -557,11 +557,11 @@ Partial Public Class BuiltinReports
                     End If
 
                 End If
-                StoreFolderSecurityForVulnerabilitiesSQL(MainTable, ShareFolder, strFolderName & " <" & strErrorDescription & "> ", strShareFolder1 & " <" & strErrorDescription & "> ", Path & " <" & strErrorDescription & "> ", convertedACEs, "", strNotInHeritedACEs,
+                StoreFolderProperties(MainTable, ShareFolder, strFolderName & " <" & strErrorDescription & "> ", strShareFolder1 & " <" & strErrorDescription & "> ", Path & " <" & strErrorDescription & "> ", convertedACEs, "", strNotInHeritedACEs,
                                                                 True)
                 ' The folder error row goes to MainTable and the effective-access error row to
                 ' MtFKiZ, the second table name given for this scan.
-                StoreFolderEffectivePermissionAccessforVulnerabilitiesSQL(MtFKiZ, ShareFolder, strFolderName & " <" & strErrorDescription & "> ", strShareFolder1 & " <" & strErrorDescription & "> ", Path & " <" & strErrorDescription & "> ", strNotInHeritedACEs, convertedDenieAces, strNotInHeritedDeniedAces, strParentPath, ParentFolderName, "", "", "", "", "", "", "", True, "")
+                StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, ShareFolder, strFolderName & " <" & strErrorDescription & "> ", strShareFolder1 & " <" & strErrorDescription & "> ", Path & " <" & strErrorDescription & "> ", strNotInHeritedACEs, convertedDenieAces, strNotInHeritedDeniedAces, strParentPath, ParentFolderName, "", "", "", "", "", "", "", True, "")
             End If
 
         Finally

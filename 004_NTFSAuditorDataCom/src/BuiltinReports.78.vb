@@ -48,7 +48,7 @@ Partial Public Class BuiltinReports
         blnResult = True
         Dim cnn As OleDbConnection = Nothing
         Try
-            If mGlob.OpenOLEDBConnection(cnn, strConnection) Then
+            If HfayH.HYMIw.OpenOLEDBConnection(cnn, strConnection) Then
                 Using objCommand = New OleDbCommand()
                     objCommand.CommandText = strCommand
                     objCommand.Connection = cnn
@@ -59,7 +59,7 @@ Partial Public Class BuiltinReports
                 End Using
 
             End If
-            mGlob.CloseOLEDBConnection(cnn)
+            HfayH.HYMIw.CloseOLEDBConnection(cnn)
         Catch ex As Exception
             WriteToLog(Err.Number(), ex.Message, "Built-in Reports", "ExecMDBQuery- " & dbName)
             blnResult = False
@@ -141,7 +141,7 @@ Partial Public Class BuiltinReports
         Dim strFolderPath As String = String.Empty
         strQuery = String.Empty
         Try
-            GetSecFolderPath(strFullFolderPath, strFolderPath, blnTrimPath)
+            GetLocationPath(strFullFolderPath, strFolderPath, blnTrimPath)
             ' BackEndDatabase 0 selects the Access database through OleDb. Any other value writes
             ' through the SQL Server connection, which is then expected to be non-null.
             If ADConnectionManager.BackEndDatabase = 0 Then

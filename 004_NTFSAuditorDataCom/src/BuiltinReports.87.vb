@@ -38,7 +38,7 @@ Partial Public Class BuiltinReports
                         Continue For
 
                     End If
-                    il(ep, strFile, "", False, False)
+                    ShowDetailedProgressTrack(ep, strFile, "", False, False)
                     Await mr(ServerName, AssignedDomainName, strFile, DomainName)
 
                 Next
@@ -102,7 +102,7 @@ Partial Public Class BuiltinReports
                     If fsTfN = True Then
                         Continue For
                     End If
-                    il(ep, strFolder, "", False, False)
+                    ShowDetailedProgressTrack(ep, strFolder, "", False, False)
 
 
                     ' The folder is reported before its children are walked, so output is in
@@ -124,7 +124,7 @@ NextFolder:
         Try
             ep = FolderPath
             ' ep is assigned first because every il call during the walk passes it as the root.
-            il(ep, ep, "", False, False)
+            ShowDetailedProgressTrack(ep, ep, "", False, False)
             FYB8gZ(lngOpID, ep, ServerName)
             kj()
 
@@ -207,7 +207,7 @@ NextFolder:
                         End If
                         If String.IsNullOrEmpty(strFile) = False AndAlso fsTfN = False Then
 
-                            il(ep, strFile, "", False, False)
+                            ShowDetailedProgressTrack(ep, strFile, "", False, False)
 
 
                             Await ku(lngOpID, DomainName, strFile, ServerName)
@@ -228,8 +228,8 @@ NextFolder:
                     GetErrorDetailsForSaving(False, ep, FolderPath, strInputFolder, strInputRegistry, strInputFile)
                     ' The exception message is appended as " <message> " to each path field so the
                     ' row shows why it failed.
-                    ybz1y(MainTable, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", TYPE_FILE, FolderPath & " <" & strErrMsg & "> ", "", True)
-                    jl(MtFKiZ, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", FolderPath & " <" & strErrMsg & "> ", "", "", "", "", "", "", "", "", True, "")
+                    StoreFileProperties(MainTable, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", TYPE_FILE, FolderPath & " <" & strErrMsg & "> ", "", True)
+                    StoreFolderSecurity(MtFKiZ, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", FolderPath & " <" & strErrMsg & "> ", "", "", "", "", "", "", "", "", True, "")
                 End If
             End Try
         End If
@@ -280,7 +280,7 @@ NextFolder:
                         Exit For
                     Else
 
-                        il(ep, strFolder, "", False, False)
+                        ShowDetailedProgressTrack(ep, strFolder, "", False, False)
 
 
                         If PowerSearch = True Then
@@ -333,10 +333,10 @@ NextFolder:
             ' PowerSearch picks which pair of table writers records the failed folder, matching
             ' the ku or dRzdM path taken above.
             If PowerSearch = True Then
-                ybz1y(MainTable, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", TYPE_FOLDER, FolderPath & " <" & strErrMsg & "> ", "", True)
-                jl(MtFKiZ, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", FolderPath & " <" & strErrMsg & "> ", "", "", "", "", "", "", "", "", True, "")
+                StoreFileProperties(MainTable, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", TYPE_FOLDER, FolderPath & " <" & strErrMsg & "> ", "", True)
+                StoreFolderSecurity(MtFKiZ, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", FolderPath & " <" & strErrMsg & "> ", "", "", "", "", "", "", "", "", True, "")
             Else
-                lu(MainTable, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", FolderPath & " <" & strErrMsg & "> ", "", "", "", True)
+                StoreFolderProperties(MainTable, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", FolderPath & " <" & strErrMsg & "> ", "", "", "", True)
                 rjCYM(MtFKiZ, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", FolderPath & " <" & strErrMsg & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
             End If
         End Try
