@@ -54,8 +54,8 @@ Partial Public Class BuiltinReports
                 ' The failing folder is written to both tables with the error text appended. For
                 ' example, "D:\Share" becomes "D:\Share <Access is denied> ". TYPE_FILE marks this
                 ' as a failure to list files; the subfolder failure below uses TYPE_FOLDER.
-                ybz1y(MainTable, StrServerName, c1 & (" <" & strError1 & "> "), c3 & (" <" & strError1 & "> "), TYPE_FILE, targetDirectory & (" <" & strError1 & "> "), "", True)
-                jl(MtFKiZ, StrServerName, c1 & (" <" & strError1 & "> "), c3 & (" <" & strError1 & "> "), targetDirectory & (" <" & strError1 & "> "), "", "", "", "", "", "", "", "", True, "")
+                StoreFileProperties(MainTable, StrServerName, c1 & (" <" & strError1 & "> "), c3 & (" <" & strError1 & "> "), TYPE_FILE, targetDirectory & (" <" & strError1 & "> "), "", True)
+                StoreFolderSecurity(MtFKiZ, StrServerName, c1 & (" <" & strError1 & "> "), c3 & (" <" & strError1 & "> "), targetDirectory & (" <" & strError1 & "> "), "", "", "", "", "", "", "", "", True, "")
             End If
         End If
         If fileEntries IsNot Nothing Then
@@ -69,14 +69,14 @@ Partial Public Class BuiltinReports
 
                 If (Not String.IsNullOrEmpty(objFile)) Then
                     If fsTfN = False Then
-                        Call il(ep, objFile, "", False, False)
+                        Call ShowDetailedProgressTrack(ep, objFile, "", False, False)
 
                         ' Audit reports go through ji with the domain name; search reports go
                         ' through kv, which takes no domain.
                         If IsSearchReport = False Then
-                            Call ji(StrServerName, objFile, lbhidesamperm, StrDomainName)
+                            Call GetFileObjectPermission(StrServerName, objFile, lbhidesamperm, StrDomainName)
                         Else
-                            Call kv(StrServerName, objFile, lbhidesamperm)
+                            Call GetFileListedAuditPermission(StrServerName, objFile, lbhidesamperm)
                         End If
                     End If
                 End If
@@ -97,8 +97,8 @@ Partial Public Class BuiltinReports
                 Dim c2 As String = String.Empty
                 Dim c3 As String = String.Empty
                 Call GetErrorDetailsForSaving(False, ep, (targetDirectory), c1, c2, c3)
-                ybz1y(MainTable, StrServerName, c1 & (" <" & strError3 & "> "), c3 & (" <" & strError3 & "> "), TYPE_FOLDER, targetDirectory & (" <" & strError3 & "> "), "", True)
-                jl(MtFKiZ, StrServerName, c1 & (" <" & strError3 & "> "), c3 & (" <" & strError3 & "> "), targetDirectory & (" <" & strError3 & "> "), "", "", "", "", "", "", "", "", True, "")
+                StoreFileProperties(MainTable, StrServerName, c1 & (" <" & strError3 & "> "), c3 & (" <" & strError3 & "> "), TYPE_FOLDER, targetDirectory & (" <" & strError3 & "> "), "", True)
+                StoreFolderSecurity(MtFKiZ, StrServerName, c1 & (" <" & strError3 & "> "), c3 & (" <" & strError3 & "> "), targetDirectory & (" <" & strError3 & "> "), "", "", "", "", "", "", "", "", True, "")
             End If
         End If
         If subdirectoryEntries IsNot Nothing Then
@@ -146,12 +146,12 @@ Partial Public Class BuiltinReports
 
 
                     If fsTfN = False Then
-                        Call il(ep, subdirectory, "", False, False)
+                        Call ShowDetailedProgressTrack(ep, subdirectory, "", False, False)
 
                         If IsSearchReport = False Then
-                            Call ji(StrServerName, subdirectory, lbhidesamperm, StrDomainName)
+                            Call GetFileObjectPermission(StrServerName, subdirectory, lbhidesamperm, StrDomainName)
                         Else
-                            Call kv(StrServerName, subdirectory, lbhidesamperm)
+                            Call GetFileListedAuditPermission(StrServerName, subdirectory, lbhidesamperm)
                         End If
 
                         'if the Enumeratesubfolder option is checked then again the same file should be enumerate to fetch the same files permission.
@@ -173,12 +173,12 @@ Partial Public Class BuiltinReports
                                     End If
                                     If (Not String.IsNullOrEmpty(subentry)) Then
                                         If fsTfN = False Then
-                                            Call il(ep, subentry, "", False, False)
+                                            Call ShowDetailedProgressTrack(ep, subentry, "", False, False)
 
                                             If IsSearchReport = False Then
-                                                Call ji(StrServerName, subentry, lbhidesamperm, StrDomainName)
+                                                Call GetFileObjectPermission(StrServerName, subentry, lbhidesamperm, StrDomainName)
                                             Else
-                                                Call kv(StrServerName, subentry, lbhidesamperm)
+                                                Call GetFileListedAuditPermission(StrServerName, subentry, lbhidesamperm)
                                             End If
                                         End If
                                     End If
@@ -412,95 +412,6 @@ L1:
             Next
         Catch ex As Exception
             WriteToLog(Err.Number(), Err.Description(), "Built-in Reports", "Copyitems")
-        End Try
-    End Sub
-    Private Sub GetListedSubFilePermissions(ByVal serverName As String, ByVal folderPath As String, ByVal enumSubFolders As Boolean, ByVal levelCount As Long, ByVal hideSamePermission As Boolean, ByVal targetDomainName As String)
-        Dim isProcessed As Boolean
-        Dim hasRights As Boolean
-        Dim IsConnected1 As Object = Nothing
-        Dim IsConnected As Object = Nothing
-        Dim folderList As List(Of String) = New List(Of String)
-
-        Dim dcName, unusedValue As String
-        dcName = String.Empty
-        unusedValue = String.Empty
-
-        Dim dcUserName, dcPassword As String
-        dcUserName = String.Empty
-        dcPassword = String.Empty
-
-
-        Dim dcInfo As DomainDCInfo
-
-        isProcessed = False
-
-        Try
-            ep = folderPath
-
-            If (Not String.IsNullOrEmpty(targetDomainName)) Then
-                op(targetDomainName, IsConnected1, dcName, dcUserName,
-                       dcPassword, hasRights)
-
-                ' A missing domain controller is only logged; the report still runs under the
-                ' given domain name.
-                If (dcName = "") Then
-                    WriteToLog(0,
-                               "Unable to find domain controller for " & targetDomainName & " .The reported information may be incorrect",
-                               "Built-in Reports", "GetListedSubFilePermissions")
-                Else
-                    ' Domain controller details are cached per domain under the upper-cased name,
-                    ' so "corp" and "CORP" share one entry. The first entry stored is kept and
-                    ' later lookups do not replace it.
-                    If Not gf.ContainsKey(targetDomainName.ToUpper()) Then
-                        dcInfo = New DomainDCInfo
-                        dcInfo.DCName = dcName
-                        dcInfo.DomainName = targetDomainName
-                        dcInfo.UserName = dcUserName
-                        dcInfo.Password = dcPassword
-                        dcInfo.IsHasRights = hasRights
-                        gf.Add(targetDomainName.ToUpper(), dcInfo)
-                    End If
-                End If
-            End If
-            ' This is set even when the domain is empty or its controller was not found.
-            AssignedDomainName = targetDomainName
-
-            'before traversing check first level folder permission
-            'then proceed 
-            Call il(ep, ep, "", False, False)
-
-            Call ji(serverName, ep, hideSamePermission, AssignedDomainName)
-
-            ' A level count of 0 means no depth limit, so the full recursive walk is used. Any
-            ' other count limits the walk to that many levels below the root.
-            If (enumSubFolders And levelCount = 0) Then
-                ProcessDirectoryWithFile(ep, serverName, hideSamePermission, enumSubFolders, AssignedDomainName)
-            ElseIf (levelCount <> 0 And enumSubFolders) Then
-
-                TraverseSubFolderFiles(folderPath, levelCount, folderList)
-
-                For Each lstfolderpath As String In folderList
-                    Call il(ep, lstfolderpath, "", False, False)
-
-                    ' The root was already reported above, so it is skipped here. The comparison
-                    ' is ordinal and case-sensitive.
-                    If (Not String.Equals(ep, lstfolderpath)) Then
-
-                        Call ji(serverName, lstfolderpath, hideSamePermission, AssignedDomainName)
-
-                    End If
-                Next
-            End If
-
-        Catch ex As Exception
-            ' Error number 5 is logged with a fixed message instead of the description.
-            If (Err.Number = 5) Then
-                WriteToLog(Err.Number(), "Access is denied", "Built-in Reports", "FindSubFilePermissions")
-            Else
-                WriteToLog(Err.Number(), Err.Description(), "Built-in Reports", "FindSubFilePermissions")
-            End If
-        Finally
-
         End Try
     End Sub
     Private Sub CollectLevelFolderPathWithFile(ByVal targetDirectory As String, ByRef itemList As List(Of String))

@@ -282,14 +282,14 @@ Partial Public Class BuiltinReports
                                                         Dim processedFolersList As String() = GetAllFoldersForIncludeUpto(enumerator1, True, varlevel.BaseFolder)
                                                         ' A Nothing folder list skips the share silently.
                                                         If Not processedFolersList Is Nothing Then
-                                                            CreateReportBackgroundworkertest2(strTableName1, strTableName2, CLng(0), CLng(0), processedFolersList, True)
+                                                            EnumerateFolders(strTableName1, strTableName2, CLng(0), CLng(0), processedFolersList, True)
                                                         End If
                                                     End If
                                             End Select
                                         Case False
                                             Dim processedFolersList As String() = GetAllFoldersForIncludeUpto(enumerator1, False)
                                             If Not processedFolersList Is Nothing Then
-                                                CreateReportBackgroundworkertest2(strTableName1, strTableName2, CLng(0), CLng(0), processedFolersList, False)
+                                                EnumerateFolders(strTableName1, strTableName2, CLng(0), CLng(0), processedFolersList, False)
                                             End If
                                     End Select
                                 Case Else
@@ -363,9 +363,9 @@ Partial Public Class BuiltinReports
                 ' strSpecialPermissions starts empty and is passed on to every report row written
                 ' below.
                 GETALLPARENTFOLDERS(FileObjectSecurity, SharePath, strSpecialPermissions)
-                GetFileObjectType(FileObjectpath, strObjectType)
+                GetInitialPath(FileObjectpath, strObjectType)
 
-                strShareName = GetShareFolderNameFromUNCPath(CurrentSharePath)
+                strShareName = GetShareFolderNameFromUNCPath(strShareUNCPath)
                 strShareName = Path.GetFileName(strShareName)
                 ' A file takes the share folder from its own path. A folder that is the share
                 ' itself uses the share path, and a nested folder uses its parent directory.
@@ -373,8 +373,8 @@ Partial Public Class BuiltinReports
                     GetShareFolderNameFromUNCPathForFile(FileObjectpath, strShareFOlderPath)
                     StrShareLocalFolderName = Path.GetFileName(strShareFOlderPath)
                 ElseIf String.Equals(strObjectType, TYPE_FOLDER) Then
-                    If String.Equals(CurrentSharePath, FileObjectpath) Then
-                        strShareFOlderPath = CurrentSharePath
+                    If String.Equals(strShareUNCPath, FileObjectpath) Then
+                        strShareFOlderPath = strShareUNCPath
                         StrShareLocalFolderName = GetShareFolderNameFromUNCPath(FileObjectpath)
                         StrShareLocalFolderName = Path.GetFileName(StrShareLocalFolderName)
                     Else
@@ -398,9 +398,9 @@ Partial Public Class BuiltinReports
 
                 ' An object with its own permissions is added to the folder lists only when its
                 ' flat report succeeds. Files and folders go to different lists.
-                If Not IsParentFolder(FileObjectpath) Then
+                If Not AllowOnlyNonsecurityAudit(FileObjectpath) Then
 
-                    If CreateFlatReportForUserPermission(MainTable, SharePath, strShareName, StrShareLocalFolderName, strObjectType, FileObjectpath, strSpecialPermissions, False) Then
+                    If StoreFileProperties(MainTable, SharePath, strShareName, StrShareLocalFolderName, strObjectType, FileObjectpath, strSpecialPermissions, False) Then
 
                         If strObjectType = TYPE_FILE Then
                             AddFileToFolders(strShareName, StrShareLocalFolderName, FileObjectpath, SharePath, strModuleName)
@@ -420,9 +420,9 @@ Partial Public Class BuiltinReports
                         strTrusteeSid = SAME_AS_PARENT
                         strIsInherited = YES
 
-                        CreateFlatReportForUserPermission(MainTable, SharePath, strShareName, StrShareLocalFolderName, strObjectType, FileObjectpath, strSpecialPermissions, False)
+                        StoreFileProperties(MainTable, SharePath, strShareName, StrShareLocalFolderName, strObjectType, FileObjectpath, strSpecialPermissions, False)
 
-                        Call WriteFlatReportPermissionEnumerationLevelLevel(MtFKiZ, SharePath, strShareName, StrShareLocalFolderName, FileObjectpath, strTrusteeSid, strAceType, strIsInherited, strAceRight, strObjectType, "", "", "", False, "")
+                        Call StoreFolderSecurity(MtFKiZ, SharePath, strShareName, StrShareLocalFolderName, FileObjectpath, strTrusteeSid, strAceType, strIsInherited, strAceRight, strObjectType, "", "", "", False, "")
 
                     End If
 
@@ -468,7 +468,7 @@ Partial Public Class BuiltinReports
         Dim SQLQuery As String
         Dim Tablename As String
         Try
-            GetFolderFilePath(strFolderName, strFolderPath, False)
+            GetLocationPath(strFolderName, strFolderPath, False)
             ' Brackets are stripped here and added back in the statements below, so
             ' FolderSecurityTable works with or without them. "[Sec]" and "Sec" both end up as
             ' "[Sec]".
@@ -486,7 +486,7 @@ Partial Public Class BuiltinReports
             ' list and the value list must stay in step.
             If ADConnectionManager.BackEndDatabase = 0 Then
                 SQLQuery = "INSERT INTO [" & Tablename & "]([TaskName],[Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Permissions],[SID],[Access Control Type],[Inherited],[Object Type],[FullFolderPath]) VALUES (" & [Quotes](ReportName) & "," & [Quotes](strHostName) & "," & [Quotes](strShareName) & "," & [Quotes](StrShareLocalFolderName) & "," & [Quotes](strFolderPath) & "," & [Quotes](strAccountName) & "," & [Quotes](strfinalPermission) & "," & [Quotes](strSID) & "," & [Quotes](straceType) & "," & [Quotes](strIsInherited) & "," & [Quotes](strObjectType) & "," & [Quotes](strFolderName) & ")"
-                temp = ExecuteNonQueryForNTFSDataCom(CurrentPath("PowerSearch.dat"), SQLQuery, "StoreSearchBasicPermission")
+                temp = ExecuteSQL(CurrentPath("PowerSearch.dat"), SQLQuery, "StoreSearchBasicPermission")
             Else
                 SQLQuery = "Insert into [" & ADConnectionManager.GetSQLDBName & "].dbo.[" & Tablename & "] ([TaskName],[Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Permissions],[SID],[Access Control Type],[Inherited],[Object Type],[FullFolderPath]) VALUES (" & [Quotes](ReportName) & "," & [Quotes](strHostName) & "," & [Quotes](strShareName) & "," & [Quotes](StrShareLocalFolderName) & "," & [Quotes](strFolderPath) & "," & [Quotes](strAccountName) & "," & [Quotes](strfinalPermission) & "," & [Quotes](strSID) & "," & [Quotes](straceType) & "," & [Quotes](strIsInherited) & "," & [Quotes](strObjectType) & "," & [Quotes](strFolderName) & ")"
                 temp = ExecuteSQLNonQueryForNTFSDataCom(ADConnectionManager.GetSQLDBName, SQLQuery, "StoreSearchBasicPermission")
@@ -549,7 +549,7 @@ Partial Public Class BuiltinReports
                 End If
                 If Not String.IsNullOrEmpty(strAccountSid) Then
                     Dim varResolvedAccount As New SecurityIdentifier(strAccountSid)
-                    IdentifyAccountDetails(varResolvedAccount, AccountDomainName, strAccountName, strAccounttype, "")
+                    TranslateAccountSid(varResolvedAccount, AccountDomainName, strAccountName, strAccounttype, "")
                     ' A SID that resolves to UNKNOWN_ACCOUNT is logged in the same way as one that
                     ' did not resolve at all.
                     If String.Equals(strAccountName, UNKNOWN_ACCOUNT, StringComparison.InvariantCultureIgnoreCase) Then

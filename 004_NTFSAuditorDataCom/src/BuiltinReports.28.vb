@@ -208,7 +208,7 @@ Partial Public Class BuiltinReports
                                         ' Rows from the "$Allow" key are reported with inherited
                                         ' YES and tag "I". Rows from the "$AllowNI" key below use
                                         ' NO and "NI". The Deny case follows the same pattern.
-                                        CallSearchOptionFiltersForPerm(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                        StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                                         blnRecordAdded = True
                                     End If
                                 End If
@@ -223,7 +223,7 @@ Partial Public Class BuiltinReports
                         ' it.
                         If PresentBaseInheritedPermissions.Count > 0 Then
                             If blnRecordAdded = False Then 'FND-02961, 02944, 03016, 02966
-                                CallSearchOptionFiltersForPerm(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                             End If
                         End If
                     End If
@@ -243,7 +243,7 @@ Partial Public Class BuiltinReports
                                 'FND-03091, FND-04658, FND-04702
                                 If blnAllowIAdvancedFound Or blnDenyIAdvancedFound Or (InheritanceMode = 3 And IsExcInherited = True And IsExcExplicit = True) Then
                                     If PresentBaseNotInheritedPermissions.Count > 0 OrElse ListPresentBaseInheritedPermissions.Count > 0 Then 'FND-02961, 02944, 03016, 02966, 02868
-                                        CallSearchOptionFiltersForPerm(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, NO, ItemObejectType, "NI", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                        StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, NO, ItemObejectType, "NI", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                                         blnRecordNIAdded = True
                                     End If
                                 End If
@@ -256,7 +256,7 @@ Partial Public Class BuiltinReports
                         ' Same fallback for the NI pass, guarded by blnRecordNIAdded.
                         If PresentBaseNotInheritedPermissions.Count > 0 Then
                             If blnRecordNIAdded = False Then 'FND-02961, 02944, 03016, 02966
-                                CallSearchOptionFiltersForPerm(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, NO, ItemObejectType, "NI", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, NO, ItemObejectType, "NI", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                             End If
                         End If
                     End If
@@ -270,7 +270,7 @@ Partial Public Class BuiltinReports
                                 'FND-03091, FND-04857
                                 If (blnAllowIAdvancedFound Or blnAllowNIAdvancedFound Or (InheritanceMode = 3 And IsExcInherited = True And IsExcExplicit = True)) Then
                                     If PresentBaseInheritedPermissions.Count > 0 OrElse ListPresentBaseInheritedPermissions.Count > 0 Then 'FND-02961, 02944, 03016, 02966, 02868
-                                        CallSearchOptionFiltersForPerm(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                        StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                                         blnRecordAdded = True
                                     End If
                                 End If
@@ -282,7 +282,7 @@ Partial Public Class BuiltinReports
                     If (blnAllowIAdvancedFound Or blnAllowNIAdvancedFound Or (InheritanceMode = 3 And IsExcInherited = True And IsExcExplicit = True)) Then
                         If PresentBaseInheritedPermissions.Count > 0 Then
                             If blnRecordAdded = False Then 'FND-02961, 02944, 03016, 02966
-                                CallSearchOptionFiltersForPerm(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                             End If
                         End If
                     End If
@@ -299,7 +299,7 @@ Partial Public Class BuiltinReports
                                 'FND-03091, FND-04658, 04702
                                 If blnAllowIAdvancedFound Or blnDenyIAdvancedFound Or (InheritanceMode = 3 And IsExcInherited = True And IsExcExplicit = True) Then
                                     If PresentBaseNotInheritedPermissions.Count > 0 OrElse ListPresentBaseInheritedPermissions.Count > 0 Then 'FND-02961, 02944, 03016, 02966, 02868
-                                        CallSearchOptionFiltersForPerm(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, NO, ItemObejectType, "NI", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                        StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, NO, ItemObejectType, "NI", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                                         blnRecordNIAdded = True
                                     End If
                                 End If
@@ -311,7 +311,7 @@ Partial Public Class BuiltinReports
                     If (blnAllowIAdvancedFound Or blnDenyIAdvancedFound Or (InheritanceMode = 3 And IsExcInherited = True And IsExcExplicit = True)) Then
                         If PresentBaseNotInheritedPermissions.Count > 0 Then
                             If blnRecordNIAdded = False Then 'FND-02961, 02944, 03016, 02966
-                                CallSearchOptionFiltersForPerm(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, NO, ItemObejectType, "NI", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
+                                StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, ListPresentBaseInheritedPermissions, ListPresentBaseNotInheritedPermissions, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, NO, ItemObejectType, "NI", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, False)
                             End If
                         End If
                     End If
@@ -335,7 +335,7 @@ Partial Public Class BuiltinReports
             For Each strKey As String In HoldingKeys.ToList()
                 Dim strValue As String = String.Empty
                 HoldingPermissions.TryGetValue(strKey, strValue)
-                HoldingPermissions(strKey) = GetExactPermissions(strValue)
+                HoldingPermissions(strKey) = RemoveDuplicatePermissions(strValue)
             Next
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "FilterExactPermissions")
@@ -375,7 +375,7 @@ Partial Public Class BuiltinReports
 
     ''' <summary>
     ''' BackEndDatabase 0 writes to the local PowerSearch.dat store. Any other value goes to SQL
-    ''' Server. TaskName comes from ReportName and Share Path from strSharePath, not from the
+    ''' Server. TaskName comes from ReportName and Share Path from strShareUNCPath, not from the
     ''' parameters.
     ''' </summary>
     Private Function StoreSearchProperties(ByVal strTableName As String, ByVal strHostName As String, ByVal strShareName As String, ByVal strItemName As String, ByVal strFullPath As String, ByVal strOwner As String, ByVal strItemType As String, ByVal strPermissions As String) As Boolean
@@ -386,19 +386,19 @@ Partial Public Class BuiltinReports
             If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
                 ' The Folder/File Path column holds the folder derived from strFullPath. The full
                 ' path itself goes to the last column.
-                GetFolderPathFromFullPath(strFullPath, strFolderPath, False)
+                GetLocationPath(strFullPath, strFolderPath, False)
                 Dim strInsertQuery As String = ""
                 ' Every value goes through Quotes before being joined into the statement text.
                 strInsertQuery = "INSERT INTO " & strTableName & "([TaskName],[Host Name],[Share Name],[Folder/File Name],[Folder/File Path],[Owner],[Share Path],[Full Path]) VALUES (" & _
-                    CommonLibrary.DatabaseFunctions.Quotes(ReportName) & "," & _
-                    CommonLibrary.DatabaseFunctions.Quotes(strHostName) & "," & _
-                    CommonLibrary.DatabaseFunctions.Quotes(strShareName) & "," & _
-                    CommonLibrary.DatabaseFunctions.Quotes(strItemName) & "," & _
-                    CommonLibrary.DatabaseFunctions.Quotes(strFolderPath) & "," & _
-                    CommonLibrary.DatabaseFunctions.Quotes(strOwner) & "," & _
-                    CommonLibrary.DatabaseFunctions.Quotes(strSharePath) & "," & _
-                    CommonLibrary.DatabaseFunctions.Quotes(strFullPath) & ")"
-                StoreSearchProperties = ExecuteAccessQuery(CurrentPath("PowerSearch.dat"), strInsertQuery, "StoreSearchProperties")
+                    HfayH.HYMIw.Quotes(ReportName) & "," & _
+                    HfayH.HYMIw.Quotes(strHostName) & "," & _
+                    HfayH.HYMIw.Quotes(strShareName) & "," & _
+                    HfayH.HYMIw.Quotes(strItemName) & "," & _
+                    HfayH.HYMIw.Quotes(strFolderPath) & "," & _
+                    HfayH.HYMIw.Quotes(strOwner) & "," & _
+                    HfayH.HYMIw.Quotes(strShareUNCPath) & "," & _
+                    HfayH.HYMIw.Quotes(strFullPath) & ")"
+                StoreSearchProperties = ExecuteSQL(CurrentPath("PowerSearch.dat"), strInsertQuery, "StoreSearchProperties")
             Else
                 StoreSearchProperties = StoreSearchPropertiesInSQL(strTableName, strHostName, strShareName, strItemName, strFullPath, strOwner, strItemType, strPermissions)
             End If
@@ -420,21 +420,21 @@ Partial Public Class BuiltinReports
         Dim sqlCmd As SqlCommand
         Dim strFolderPath As String = String.Empty
         Try
-            GetFolderPathFromFullPath(strFullPath, strFolderPath, False)
+            GetLocationPath(strFullPath, strFolderPath, False)
             ' The connection is opened against "Master", which is why the table name is qualified
             ' with the database from GetSQLDBName.
-            If CommonLibrary.DatabaseFunctions.OpenSQLConnection(sqlConn, "Master") Then
+            If HfayH.HYMIw.OpenSQLConnection(sqlConn, "Master") Then
                 ' There is no column list, so the eight values must match the table's column
                 ' order: task, host, share, item, folder, owner, share path, full path.
                 Dim strInsertQuery As String = "Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & " values (" & _
-                    CommonLibrary.DatabaseFunctions.Quotes(ReportName) & "," & _
-                    CommonLibrary.DatabaseFunctions.Quotes(strHostName) & "," & _
-                    CommonLibrary.DatabaseFunctions.Quotes(strShareName) & "," & _
-                    CommonLibrary.DatabaseFunctions.Quotes(strItemName) & "," & _
-                    CommonLibrary.DatabaseFunctions.Quotes(strFolderPath) & "," & _
-                    CommonLibrary.DatabaseFunctions.Quotes(strOwner) & "," & _
-                    CommonLibrary.DatabaseFunctions.Quotes(strSharePath) & "," & _
-                    CommonLibrary.DatabaseFunctions.Quotes(strFullPath) & ")"
+                    HfayH.HYMIw.Quotes(ReportName) & "," & _
+                    HfayH.HYMIw.Quotes(strHostName) & "," & _
+                    HfayH.HYMIw.Quotes(strShareName) & "," & _
+                    HfayH.HYMIw.Quotes(strItemName) & "," & _
+                    HfayH.HYMIw.Quotes(strFolderPath) & "," & _
+                    HfayH.HYMIw.Quotes(strOwner) & "," & _
+                    HfayH.HYMIw.Quotes(strShareUNCPath) & "," & _
+                    HfayH.HYMIw.Quotes(strFullPath) & ")"
                 sqlCmd = New SqlCommand(strInsertQuery, sqlConn)
                 sqlCmd.ExecuteNonQuery()
                 If Err.Number <> 0 Then
@@ -444,7 +444,7 @@ Partial Public Class BuiltinReports
                 End If
                 StoreSearchPropertiesInSQL = True
             End If
-            CommonLibrary.DatabaseFunctions.CloseSQLConnection(sqlConn, True)
+            HfayH.HYMIw.CloseSQLConnection(sqlConn, True)
         Catch ex As Exception
             StoreSearchPropertiesInSQL = False
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreSearchPropertiesInSQL")

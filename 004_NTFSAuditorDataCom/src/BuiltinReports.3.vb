@@ -86,14 +86,14 @@ Partial Public Class BuiltinReports
         Dim blnExists As Boolean = False
         Dim blnIsLocalBinding As Boolean
         Dim blnIsconnect As Boolean
-        Dim ConMGRConnectionStatus As ConMGRConstants.ConMGRConnectionStatusEnum
+        Dim ConMGRConnectionStatus As mVariables.ConMGRConnectionStatusEnum
 
         Try
 
             Dim strlevel() As String
             Dim objConnectInfo As Object
             ep = strTopFolder
-            Call ShowProgress("", "", "Finding domain controller. Please wait", False, False)
+            Call ShowDetailedProgressTrack("", "", "Finding domain controller. Please wait", False, False)
             ' When XstrDomainName is empty, AssignedDomainName, AssignedDomainController and the
             ' stored credentials keep the values set for an earlier folder.
             If Not String.IsNullOrEmpty(XstrDomainName) Then
@@ -126,7 +126,7 @@ Partial Public Class BuiltinReports
                 End If
             End If
 
-            ConMGRConnectionStatus = ConMGRConstants.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected
+            ConMGRConnectionStatus = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected
             blnShowPrompt = True
             ' Non-interactive runs never prompt or connect. They only record whether the current
             ' user has rights.
@@ -144,20 +144,20 @@ Partial Public Class BuiltinReports
                     objStatus = xW9ZbZ.GetConnectionStatus(AssignedDomainName)
                     objConnectInfo = Nothing
                     If xW9ZbZ.GetConnectionObject(AssignedDomainName, objConnectInfo) Then
-                        OnDZoZ = objConnectInfo.GetInfo(ConMGRConstants.ConMGRPropertyEnum.ConMGRPropertyUserName)
-                        LfNrPZ = objConnectInfo.GetInfo(ConMGRConstants.ConMGRPropertyEnum.ConMGRPropertyPassword)
+                        OnDZoZ = objConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                        LfNrPZ = objConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                         objConnectInfo = Nothing
                     End If
-                    If Not objStatus = ConMGRConstants.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled Then
+                    If Not objStatus = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled Then
                         ' blnShowPrompt is True, so the user may be asked for credentials while
                         ' connecting to the domain controller's root\cimv2 namespace.
-                        Me.bStHM = HelperModule.ConnectToComputer(xW9ZbZ, AssignedDomainName, AssignedDomainController, "root\cimv2", OnDZoZ, LfNrPZ, objConnection, blnShowPrompt, MainWindowHandle, ConMGRConnectionStatus, blnIsconnect, strMessage, blnIsLocalBinding)
+                        Me.bStHM = HfayH.HYMIw.ConnectToComputer(xW9ZbZ, AssignedDomainName, AssignedDomainController, "root\cimv2", OnDZoZ, LfNrPZ, objConnection, blnShowPrompt, MainWindowHandle, ConMGRConnectionStatus, blnIsconnect, strMessage, blnIsLocalBinding)
                         If blnIsconnect Then
                             ' The credentials are read back after connecting, so that values
                             ' entered at a prompt are kept for later folders in the same domain.
                             If xW9ZbZ.GetConnectionObject(AssignedDomainName, objConnectAs) Then
-                                OnDZoZ = objConnectAs.GetInfo(ConMGRConstants.ConMGRPropertyEnum.ConMGRPropertyUserName)
-                                LfNrPZ = objConnectAs.GetInfo(ConMGRConstants.ConMGRPropertyEnum.ConMGRPropertyPassword)
+                                OnDZoZ = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                                LfNrPZ = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                                 objConnectAs = Nothing
                             End If
                         End If
@@ -171,7 +171,7 @@ Partial Public Class BuiltinReports
 
 
             End If
-            Call ShowProgress(ep, ep, "", False, False)
+            Call ShowDetailedProgressTrack(ep, ep, "", False, False)
             ' The top folder is always recorded first, whichever subfolder mode applies.
             GetACLofDACFolder(objComputer, ep, blnIdenticalStatus, AssignedDomainName)
             ' Only one mode runs, checked in this order: Upto, Onlyon, After, Leaf. If
@@ -181,9 +181,9 @@ Partial Public Class BuiltinReports
                 Call ProcessDirectory(blnListLevel, ep, objComputer, blnIdenticalStatus, XstrDomainName)
             ElseIf lngSubFolderLevel <> 0 Or Me.IncludeLeaf = True Then
                 If Me.IncludeUpto = True Then
-                    FindSubFolderPermissions(strTopFolder, lngSubFolderLevel, strSubFolders)
+                    TraverseSubFolders(strTopFolder, lngSubFolderLevel, strSubFolders)
                     For Each strSubFolder As String In strSubFolders
-                        Call ShowProgress(ep, strSubFolder, "", False, False)
+                        Call ShowDetailedProgressTrack(ep, strSubFolder, "", False, False)
                         ' The top folder was already recorded above. Skipping it here keeps it
                         ' from being written twice.
                         If Not String.Equals(strSubFolder, ep) Then
@@ -191,25 +191,25 @@ Partial Public Class BuiltinReports
                         End If
                     Next strSubFolder
                 ElseIf Me.IncludeOnlyon = True Then
-                    GetsubfolderonlyonPermissions(strTopFolder, 0, strSubFolders)
+                    TraverseSubFoldersOnlyOn(strTopFolder, 0, strSubFolders)
                     For Each strSubFolder As String In strSubFolders
-                        Call ShowProgress(ep, strSubFolder, "", False, False)
+                        Call ShowDetailedProgressTrack(ep, strSubFolder, "", False, False)
                         If Not String.Equals(strSubFolder, ep) Then
                             GetACLofDACFolder(objComputer, strSubFolder, blnIdenticalStatus, XstrDomainName)
                         End If
                     Next strSubFolder
                 ElseIf Me.IncludeAfter = True Then
-                    GetsubfolderAfterPermissions(strTopFolder, 0, strSubFolders)
+                    TraverseSubFoldersAfter(strTopFolder, 0, strSubFolders)
                     For Each strSubFolder As String In strSubFolders
-                        Call ShowProgress(ep, strSubFolder, "", False, False)
+                        Call ShowDetailedProgressTrack(ep, strSubFolder, "", False, False)
                         If Not String.Equals(strSubFolder, ep) Then
                             GetACLofDACFolder(objComputer, strSubFolder, blnIdenticalStatus, XstrDomainName)
                         End If
                     Next strSubFolder
                 ElseIf Me.IncludeLeaf = True Then
-                    GetsubfolderleafPermissions(strTopFolder, strSubFolders)
+                    TraverseSubFoldersOnLeaf(strTopFolder, strSubFolders)
                     For Each strSubFolder As String In strSubFolders
-                        Call ShowProgress(ep, strSubFolder, "", False, False)
+                        Call ShowDetailedProgressTrack(ep, strSubFolder, "", False, False)
                         If Not String.Equals(strSubFolder, ep) Then
                             GetACLofDACFolder(objComputer, strSubFolder, blnIdenticalStatus, XstrDomainName)
                         End If
@@ -247,13 +247,13 @@ Partial Public Class BuiltinReports
         Dim blnExists As Boolean = False
         Dim blnIsLocalBinding As Boolean
         Dim blnIsconnect As Boolean
-        Dim ConMGRConnectionStatus As ConMGRConstants.ConMGRConnectionStatusEnum
+        Dim ConMGRConnectionStatus As mVariables.ConMGRConnectionStatusEnum
         Try
 
             Dim strlevel() As String
             Dim objConnectInfo As Object
             ep = strTopFolder
-            Call ShowProgress(ep, ep, "Finding domain controller.Please wait", False, False)
+            Call ShowDetailedProgressTrack(ep, ep, "Finding domain controller.Please wait", False, False)
             ' Same domain controller lookup and credential reset as in ListSubDACPermissons, with
             ' the same carry-over of earlier values when XstrDomainName is empty.
             If Not String.IsNullOrEmpty(XstrDomainName) Then
@@ -277,7 +277,7 @@ Partial Public Class BuiltinReports
                     WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "FindSubFolderPermissions")
                 End If
             End If
-            ConMGRConnectionStatus = ConMGRConstants.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected
+            ConMGRConnectionStatus = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected
             blnShowPrompt = True
             If IsInteractive = "Y" Then
                 If Not String.IsNullOrEmpty(AssignedDomainName) Then
@@ -291,17 +291,17 @@ Partial Public Class BuiltinReports
                     objStatus = xW9ZbZ.GetConnectionStatus(AssignedDomainName)
                     objConnectInfo = Nothing
                     If xW9ZbZ.GetConnectionObject(AssignedDomainName, objConnectInfo) Then
-                        OnDZoZ = objConnectInfo.GetInfo(ConMGRConstants.ConMGRPropertyEnum.ConMGRPropertyUserName)
-                        LfNrPZ = objConnectInfo.GetInfo(ConMGRConstants.ConMGRPropertyEnum.ConMGRPropertyPassword)
+                        OnDZoZ = objConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                        LfNrPZ = objConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                         objConnectInfo = Nothing
 
                     End If
-                    If Not objStatus = ConMGRConstants.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled Then
-                        Me.bStHM = HelperModule.ConnectToComputer(xW9ZbZ, AssignedDomainName, AssignedDomainController, "root\cimv2", OnDZoZ, LfNrPZ, objConnection, blnShowPrompt, MainWindowHandle, ConMGRConnectionStatus, blnIsconnect, strMessage, blnIsLocalBinding)
+                    If Not objStatus = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled Then
+                        Me.bStHM = HfayH.HYMIw.ConnectToComputer(xW9ZbZ, AssignedDomainName, AssignedDomainController, "root\cimv2", OnDZoZ, LfNrPZ, objConnection, blnShowPrompt, MainWindowHandle, ConMGRConnectionStatus, blnIsconnect, strMessage, blnIsLocalBinding)
                         If blnIsconnect Then
                             If xW9ZbZ.GetConnectionObject(AssignedDomainName, objConnectAs) Then
-                                OnDZoZ = objConnectAs.GetInfo(ConMGRConstants.ConMGRPropertyEnum.ConMGRPropertyUserName)
-                                LfNrPZ = objConnectAs.GetInfo(ConMGRConstants.ConMGRPropertyEnum.ConMGRPropertyPassword)
+                                OnDZoZ = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                                LfNrPZ = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                                 objConnectAs = Nothing
                             End If
                         End If
@@ -312,16 +312,16 @@ Partial Public Class BuiltinReports
             Else
                 yASZeZ = HasRights("")
             End If
-            Call ShowProgress(ep, ep, "", False, False)
+            Call ShowDetailedProgressTrack(ep, ep, "", False, False)
             GetACLofDACFolder(objComputer, ep, blnIdenticalStatus, AssignedDomainName)
             ' IncludeLeaf is not considered here. With blnListLevel False and a level of 0, only
             ' the top folder is recorded.
             If blnListLevel = True And lngSubFolderLevel = 0 Then
                 Call ProcessDirectory(blnListLevel, ep, objComputer, blnIdenticalStatus, XstrDomainName)
             ElseIf lngSubFolderLevel <> 0 Then
-                FindSubFolderPermissions(strTopFolder, lngSubFolderLevel, strSubFolders)
+                TraverseSubFolders(strTopFolder, lngSubFolderLevel, strSubFolders)
                 For Each strSubFolder As String In strSubFolders
-                    Call ShowProgress(ep, strSubFolder, "", False, False)
+                    Call ShowDetailedProgressTrack(ep, strSubFolder, "", False, False)
                     ' Skips the top folder, which was recorded just above.
                     If Not String.Equals(strSubFolder, ep) Then
                         GetACLofDACFolder(objComputer, strSubFolder, blnIdenticalStatus, XstrDomainName)

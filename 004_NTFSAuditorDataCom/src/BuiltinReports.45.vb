@@ -45,7 +45,7 @@ Partial Public Class BuiltinReports
         Dim FullPath As String = String.Empty
         Dim strInsertQuery As String = String.Empty
         Try
-            SetCurrentPath(ShareFolderPath, FullPath, IncludeOwner)
+            GetLocationPath(ShareFolderPath, FullPath, IncludeOwner)
             If OpenSQLConnection(connection, ADConnectionManager.GetSQLDBName()) = True Then
                 strInsertQuery = "Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & StoreTable & _
                 "([Host Name],[SecShareName],[SecFolderName],[SecFolderPath],[User Name],[Security] ,[Inherited],[Apply To],[Access Type],[SID],[Account Type],[Member of],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) " & _
@@ -212,117 +212,6 @@ Partial Public Class BuiltinReports
         End Try
     End Sub
 
-    ''' <summary>
-    ''' Stores rows for each gg entry for which IsGroupEnable returns True. Permission data
-    ''' comes from the cache in eg when a row matches, otherwise from a live member lookup.
-    ''' </summary>
-    Private Sub GetListedMemberInformation(strTableName As String)
-        Dim bln As Boolean
-        Dim myConnection As OleDbConnection = Nothing
-        Dim conn As SqlConnection = Nothing
-        Dim myDataRow1 As DataRow()
-        Dim blnExists As Boolean
-        Dim MembersStr As String = ""
-        Dim MembersType As String = ""
-        Dim SubGroupMembers As String = ""
-        Dim GroupMemberInfo As GroupMemeberInfo
-        Dim queryStr As String
-        Dim iLoopCount As Integer
-        Dim MemberTypeInformation As Object
-        Dim GroupMemberEnumerator As List(Of GroupMemeberInfo).Enumerator
-        Dim UsersEnumerator As List(Of Object).Enumerator
-        Try
-            bln = False
-            myDataRow1 = Nothing
-            blnExists = False
-            If gg.Count > 0 Then
-
-                If ADConnectionManager.BackEndDatabase = 0 Then
-                    bln = OpenOLEDBConnection(myConnection, CurrentPath(DatabaseName))
-                Else
-                    bln = OpenSQLConnection(conn, ADConnectionManager.GetSQLDBName())
-                End If
-
-                If bln Then
-                    Try
-                        GroupMemberEnumerator = gg.GetEnumerator()
-                        While GroupMemberEnumerator.MoveNext()
-                            GroupMemberInfo = GroupMemberEnumerator.Current
-
-                            ' IsGroupEnable is checked once per entry. When it returns False,
-                            ' the entry stores nothing.
-                            If IsGroupEnable() Then
-                                If eg.Rows.Count > 0 Then
-                                    ' Single quotes are doubled so that a value such as a'b
-                                    ' becomes 'a''b' inside the DataTable.Select filter.
-                                    ' Nothing is treated as an empty string.
-                                    queryStr = "ServerName ='" & If(GroupMemberInfo.ServerName, String.Empty).Replace("'", "''") & "' And  UserName = '" & If(GroupMemberInfo.strSidValue, String.Empty).Replace("'", "''") & "'"
-                                    myDataRow1 = eg.Select(queryStr)
-                                    If myDataRow1.Length > 0 Then
-                                        blnExists = True
-                                    Else
-                                        blnExists = False
-                                    End If
-                                End If
-                                If blnExists Then
-                                    ' norUMZ and ef are reset for each entry, so ef afterwards
-                                    ' holds only what this entry's lookup added.
-                                    norUMZ = GroupMemberInfo.strSidValue
-                                    ef.Clear()
-                                    For iLoopCount = 0 To myDataRow1.Length - 1
-                                        ' Cached rows supply columns 2, 3 and 4 of each
-                                        ' matching eg row.
-                                        CurrentGMIPermission(myDataRow1(iLoopCount)(2), myDataRow1(iLoopCount)(3), myDataRow1(iLoopCount)(4))
-                                    Next
-                                Else
-                                    norUMZ = GroupMemberInfo.strSidValue
-                                    ef.Clear()
-                                    GetMemberInformation(ObjectType.USER, GroupMemberInfo.strSidValue, GroupMemberInfo.ServerName)
-                                End If
-
-                                ' One row is stored per collected member. An entry with none
-                                ' collected still stores a single row.
-                                If ef.Count > 0 Then
-                                    Try
-                                        UsersEnumerator = ef.GetEnumerator()
-                                        While UsersEnumerator.MoveNext()
-                                            MemberTypeInformation = UsersEnumerator.Current
-                                            ' MemberTypeInformation is typed Object, so Members,
-                                            ' Type and SubGroup are late-bound and resolved at
-                                            ' run time. An item in ef without them throws and
-                                            ' ends the whole loop through the outer Catch.
-                                            MembersStr = MemberTypeInformation.Members
-                                            MembersType = MemberTypeInformation.Type
-                                            SubGroupMembers = MemberTypeInformation.SubGroup
-                                            StoreBasicShareInformation(strTableName, GroupMemberInfo.ServerName, GroupMemberInfo.strShareName, GroupMemberInfo.strFolderName, GroupMemberInfo.strFolderPath, GroupMemberInfo.strSidValue, GroupMemberInfo.strPermission.ToString(), GroupMemberInfo.strIsInherited, GroupMemberInfo.strApplyTo, GroupMemberInfo.strAccountType, GroupMemberInfo.strAccessType, GroupMemberInfo.strObjectSIDValue, "", MembersStr.ToString(), MembersType.ToString(), SubGroupMembers.ToString(), False, "")
-                                        End While
-                                    Finally
-                                        UsersEnumerator.Dispose()
-                                    End Try
-                                Else
-                                    StoreBasicShareInformation(strTableName, GroupMemberInfo.ServerName, GroupMemberInfo.strShareName, GroupMemberInfo.strFolderName, GroupMemberInfo.strFolderPath, GroupMemberInfo.strSidValue, GroupMemberInfo.strPermission.ToString(), GroupMemberInfo.strIsInherited, GroupMemberInfo.strApplyTo, GroupMemberInfo.strAccountType, GroupMemberInfo.strAccessType, GroupMemberInfo.strObjectSIDValue, "", MembersStr.ToString(), MembersType.ToString(), SubGroupMembers.ToString(), False, "")
-                                End If
-                            End If
-                        End While
-                    Finally
-                        GroupMemberEnumerator.Dispose()
-                    End Try
-                End If
-
-                If bln Then
-
-                    If ADConnectionManager.BackEndDatabase = 0 Then
-                        CloseOLEDBConnection(myConnection)
-                    Else
-                        CloseSQLConnection(conn, False)
-                    End If
-                End If
-            End If
-        Catch ex As Exception
-            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "GetListedMemberInformation")
-        End Try
-    End Sub
-
     '\\AD050 Code Changes: QueryManagerToStoreAsync
     '\\Purpose : LinkTo Action block For Folder Details
     '**************************************************************************************************
@@ -358,7 +247,7 @@ Partial Public Class BuiltinReports
             eg5ivZ = New BufferBlock(Of FolderPipeline.FolderWorkItem)(New DataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount})
             ' With MaxDegreeOfParallelism above 1 the handler runs on several threads at once,
             ' so any field it touches is shared between them.
-            gr = New ActionBlock(Of FolderPipeline.FolderWorkItem)(New Func(Of FolderPipeline.FolderWorkItem, Task)(AddressOf LinkToShareFolderFileDetailsAsync), New ExecutionDataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
+            gr = New ActionBlock(Of FolderPipeline.FolderWorkItem)(New Func(Of FolderPipeline.FolderWorkItem, Task)(AddressOf LinkToShareFolderDetailsAsync), New ExecutionDataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
             ' PropagateCompletion lets Complete on eg5ivZ complete gr after gr has drained,
             ' and passes a fault on as well. gr.Completion therefore marks the end of all
             ' queued work.
@@ -431,7 +320,7 @@ Partial Public Class BuiltinReports
             ' GetInitialPath sets StrObject. If it is neither TYPE_FILE nor TYPE_FOLDER,
             ' strFileName stays empty.
             GetInitialPath(ObjectPath, StrObject)
-            ObjShare = GetShareFolderNameFromUNCPath(UNCInitialPath)
+            ObjShare = GetShareFolderNameFromUNCPath(strShareUNCPath)
             ObjShare = Path.GetFileName(ObjShare)
             If StrObject = TYPE_FILE Then
                 blnObjectIsAFolder = False
@@ -441,8 +330,8 @@ Partial Public Class BuiltinReports
                 blnObjectIsAFolder = True
                 ' The share root itself has no parent, so its own path is used for
                 ' ParentFolderPath.
-                If String.Equals(UNCInitialPath, ObjectPath) Then
-                    ParentFolderPath = UNCInitialPath
+                If String.Equals(strShareUNCPath, ObjectPath) Then
+                    ParentFolderPath = strShareUNCPath
                     strFileName = GetShareFolderNameFromUNCPath(ObjectPath)
                     strFileName = Path.GetFileName(strFileName)
                 Else
@@ -458,7 +347,7 @@ Partial Public Class BuiltinReports
             '\\AD056 File column in NTFS audit report is missing
             objSecurity = System.IO.File.GetAccessControl(ObjectPath)
             '* Build object's name
-            GetObjectSrcFullName(objSecurity, ServerName, strFullObjectName)
+            GetFolderOwner(objSecurity, ServerName, strFullObjectName)
             ' Status output comes after the ACL read. A path whose ACL cannot be read is
             ' therefore never written to the status file and goes to the Catch instead.
             If IsInteractive = "N" Then
@@ -472,7 +361,7 @@ Partial Public Class BuiltinReports
             ' blnHideIdenticalPerms is set, nothing is stored for this object.
             If Not AllowOnlyNonsecurityAudit(ObjectPath) Then
                 '\\AD056 File column in NTFS audit report is missing
-                If GetObjectPermission(MainTable,
+                If StoreFileProperties(MainTable,
                                   ServerName,
                                   ObjShare,
                                   strFileName,
@@ -480,7 +369,7 @@ Partial Public Class BuiltinReports
                                   ObjectPath,
                                   strFullObjectName,
                                   False) Then
-                    GetObjectOwnerPermissions(blnObjectIsAFolder,
+                    ProcessFileAceList(blnObjectIsAFolder,
                                        ObjShare,
                                        strFileName,
                                        ObjectPath,
@@ -499,7 +388,7 @@ Partial Public Class BuiltinReports
                         ' For Report223, rows are stored only while iMWy is True. If iMWy is
                         ' False here, GetSelectedAccountsFromDB runs and iMWy is tested again.
                         If iMWy Then
-                            GetObjectPermission(MainTable,
+                            StoreFileProperties(MainTable,
                       ServerName,
                       ObjShare,
                       strFileName,
@@ -507,7 +396,7 @@ Partial Public Class BuiltinReports
                       ObjectPath,
                       strFullObjectName,
                       False)
-                            StoreBasicShareInformation(MtFKiZ,
+                            WriteReportData(MtFKiZ,
                                                      ServerName,
                                                      ObjShare,
                                                      strFileName,
@@ -521,11 +410,11 @@ Partial Public Class BuiltinReports
                         Else
                             'this call is for assigning values from Db into variables
                             GetSelectedAccountsFromDB(ReportId,
-                              UNCInitialPath,
+                              strShareUNCPath,
                               MainTable,
                               MtFKiZ)
                             If iMWy Then
-                                GetObjectPermission(MainTable,
+                                StoreFileProperties(MainTable,
                            ServerName,
                            ObjShare,
                            strFileName,
@@ -533,7 +422,7 @@ Partial Public Class BuiltinReports
                            ObjectPath,
                            strFullObjectName,
                            False)
-                                StoreBasicShareInformation(MtFKiZ,
+                                WriteReportData(MtFKiZ,
                                                           ServerName,
                                                           ObjShare,
                                                           strFileName,
@@ -547,7 +436,7 @@ Partial Public Class BuiltinReports
                             End If
                         End If
                     Else
-                        GetObjectPermission(MainTable,
+                        StoreFileProperties(MainTable,
                           ServerName,
                           ObjShare,
                           strFileName,
@@ -555,7 +444,7 @@ Partial Public Class BuiltinReports
                           ObjectPath,
                           strFullObjectName,
                           False)
-                        StoreBasicShareInformation(MtFKiZ,
+                        WriteReportData(MtFKiZ,
                                                 ServerName,
                                                 ObjShare,
                                                 strFileName,
@@ -568,7 +457,7 @@ Partial Public Class BuiltinReports
                           False, "")
                     End If
                 Else
-                    GetObjectPermission(MainTable,
+                    StoreFileProperties(MainTable,
                          ServerName,
                          ObjShare,
                          strFileName,
@@ -576,7 +465,7 @@ Partial Public Class BuiltinReports
                          ObjectPath,
                          strFullObjectName,
                          False)
-                    StoreBasicShareInformation(MtFKiZ,
+                    WriteReportData(MtFKiZ,
                                              ServerName,
                                              ObjShare,
                                              strFileName,
@@ -604,7 +493,7 @@ Partial Public Class BuiltinReports
             ' ". Such rows are written only when IncludeErrorDetails is set and a description
             ' exists.
             If IncludeErrorDetails AndAlso Not String.IsNullOrEmpty(StrError) Then
-                GetObjectPermission(MainTable,
+                StoreFileProperties(MainTable,
                          ServerName,
                          ObjShare + " <" + StrError + "> ",
                          strFileName + " <" + StrError + "> ",
@@ -612,7 +501,7 @@ Partial Public Class BuiltinReports
                          ObjectPath + " <" + StrError + "> ",
                          strFullObjectName,
                          True)
-                StoreBasicShareInformation(MtFKiZ,
+                WriteReportData(MtFKiZ,
                                        ServerName,
                                        ObjShare + " <" + StrError + "> ",
                                        strFileName + " <" + StrError + "> ",

@@ -26,11 +26,11 @@ Partial Public Class BuiltinReports
             ' Result 5 is handled on its own path. There the read is tried again only after both
             ' the session check and the registry check pass. Otherwise the method returns an empty
             ' list.
-            intRet = gw(strServername, strUserName, 0, 1, ptrBuffer, 1024, intEntriesRead, intTotalEntries)
+            intRet = NetUserGetLocalGroups(strServername, strUserName, 0, 1, ptrBuffer, 1024, intEntriesRead, intTotalEntries)
             If intRet = 5 Then 'no access right,limited build-in users 
                 If HfayH.HYMIw.CheckSessionStatus(strServername, IsInteractive) = True Then
                     If HfayH.HYMIw.IsRegistryAccessAllowed(strServername, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") = True Then
-                        intRet = gw(strServername, strUserName, 0, 1, ptrBuffer, 1024, intEntriesRead, intTotalEntries)
+                        intRet = NetUserGetLocalGroups(strServername, strUserName, 0, 1, ptrBuffer, 1024, intEntriesRead, intTotalEntries)
                         If intRet = 0 Then
                             For It As Integer = 0 To intEntriesRead - 1
                                 ' Entries sit one after another as fixed-size structures, so entry
@@ -46,12 +46,12 @@ Partial Public Class BuiltinReports
                                 End If
                             Next
                             ' The buffer is released only after every entry has been copied out.
-                            gx(ptrBuffer)
+                            NetApiBufferFree(ptrBuffer)
                         End If
                     End If
                 End If
             Else
-                intRet = gw(strServername, strUserName, 0, 1, ptrBuffer, 1024, intEntriesRead, intTotalEntries)
+                intRet = NetUserGetLocalGroups(strServername, strUserName, 0, 1, ptrBuffer, 1024, intEntriesRead, intTotalEntries)
                 If (intRet = 0) Then
                     For It As Integer = 0 To intEntriesRead - 1
                         Dim itPtr As New IntPtr(ptrBuffer.ToInt32() + intOffset)
@@ -61,7 +61,7 @@ Partial Public Class BuiltinReports
                             strBufGrp.Add(grpInfo.GroupName)
                         End If
                     Next
-                    gx(ptrBuffer)
+                    NetApiBufferFree(ptrBuffer)
                 End If
             End If
         Catch ex As Exception
@@ -95,14 +95,14 @@ Partial Public Class BuiltinReports
                 If fsTfN = False Then
                     strDomain = Mid(userpath, 1, InStr(userpath, "\") - 1)
                     'get domaincontroller
-                    AssignedDomainController = ahSrJ(strDomain, objDomainContext, objDom, blnAssDC, exc, blnGetDMinfo, NetBiosName, objctx)
+                    AssignedDomainController = GetDomainController(strDomain, objDomainContext, objDom, blnAssDC, exc, blnGetDMinfo, NetBiosName, objctx)
                     ' A missing domain controller is only logged. The lookup still continues, so
                     ' the result may be incomplete, as the message says.
                     If AssignedDomainController = String.Empty Then
                         WriteToLog(0, "Domain: " & strDomain & ",GroupName: " & userpath, "Built-in Reports", "GetMembershipForUserFromDC")
                         WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "GetMembershipForUserFromDC")
                     End If
-                    jg(userpath, userGroupPath)
+                    GetUserADsPath(userpath, userGroupPath)
                     If Not String.IsNullOrEmpty(userGroupPath) Then
                         Call GetUserTokenFormPath(userGroupPath, intUsrGrpTyp)
                         If enttyp <> 2 Then
@@ -194,13 +194,13 @@ Partial Public Class BuiltinReports
                     ' Catch with an empty list.
                     strDomain = Mid(strGrouppath, 1, InStr(strGrouppath, "\") - 1)
                     'get domaincontroller
-                    AssignedDomainController = ahSrJ(strDomain, objDomainContext, objDom, blnAssDC, exc, blnGetDMinfo, NetBiosName, objctx)
+                    AssignedDomainController = GetDomainController(strDomain, objDomainContext, objDom, blnAssDC, exc, blnGetDMinfo, NetBiosName, objctx)
 
                     If AssignedDomainController = String.Empty Then
                         WriteToLog(0, "Domain: " & strDomain & ",GroupName: " & strGrouppath, "Built-in Reports", "GetMembershipForGroupFromDC")
                         WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "GetMembershipForGroupFromDC")
                     End If
-                    jf(strGrouppath, strParGrpPath)
+                    GetUserADsPath(strGrouppath, strParGrpPath)
                     If Not String.IsNullOrEmpty(strParGrpPath) Then
                         Call GetGroupTokenFrompath(strParGrpPath, intGrpTyp)
                         If enttyp <> 2 Then
@@ -281,7 +281,7 @@ Partial Public Class BuiltinReports
                         ' Leaving on a detected loop keeps the current hop in strTraversedPath for
                         ' the caller.
                         If blnLoop = True Then Exit For
-                        blnLoop = Tbp7lZ(sResultSet.Path, strMemberName, strTraversedPath, lstVisited)
+                        blnLoop = GetMemberofGroups(sResultSet.Path, strMemberName, strTraversedPath, lstVisited)
                         If blnLoop = True Then Exit For
                         ' Undoes the append above before the next sibling. Replace removes every
                         ' match: with "A->B->C" and a value of "B", the result is "A->C".
@@ -357,12 +357,12 @@ Partial Public Class BuiltinReports
             End If
             Dim newStruct As New LOCALGROUP_MEMBERS_INFO_3
             Dim intTotalEntries As Integer
-            intRet = cJmiQ(ServerName, strGrpName, 0, ptrBuffer, -1, intEntriesRead, intTotalEntries, IntPtr.Zero)
+            intRet = NetGroupGetUsers(ServerName, strGrpName, 0, ptrBuffer, -1, intEntriesRead, intTotalEntries, IntPtr.Zero)
             If intRet = 5 Then
                 If HfayH.HYMIw.CheckSessionStatus(ServerName, IsInteractive) = True Then
                     If HfayH.HYMIw.IsRegistryAccessAllowed(ServerName, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") = True Then
                         Dim offset As Integer = 0
-                        intRet = cJmiQ(ServerName, GroupName, 0, ptrBuffer, -1, intEntriesRead, intTotalEntries, IntPtr.Zero)
+                        intRet = NetGroupGetUsers(ServerName, GroupName, 0, ptrBuffer, -1, intEntriesRead, intTotalEntries, IntPtr.Zero)
                         If (intRet = 0) Then
                             For a As Integer = 0 To (intEntriesRead - 1)
                                 Dim itPtr As New IntPtr(ptrBuffer.ToInt32() + offset)
@@ -376,14 +376,14 @@ Partial Public Class BuiltinReports
                             Next
                         End If
                         ' Released only inside the checks, once the retry path has been taken.
-                        gx(ptrBuffer)
+                        NetApiBufferFree(ptrBuffer)
                     End If
                 End If
             Else
                 Dim newStruct2 As New LOCALGROUP_MEMBERS_INFO_3
                 Dim ndx2 As IntPtr
                 Dim offset2 As Integer = 0
-                intRet = cJmiQ(ServerName, strGrpName, 0, ptrBuffer, -1, intEntriesRead, intTotalEntries, IntPtr.Zero)
+                intRet = NetGroupGetUsers(ServerName, strGrpName, 0, ptrBuffer, -1, intEntriesRead, intTotalEntries, IntPtr.Zero)
                 If (intRet = 0) Then
                     For a As Integer = 0 To (intEntriesRead - 1)
                         ndx2 = New IntPtr(ptrBuffer.ToInt32() + offset2)
@@ -394,7 +394,7 @@ Partial Public Class BuiltinReports
                         End If
                     Next
                 End If
-                gx(ptrBuffer)
+                NetApiBufferFree(ptrBuffer)
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetLocalCustomGroupMemberhip")
@@ -406,18 +406,6 @@ Partial Public Class BuiltinReports
 
 #Region "Search Sharepermission Details"
 
-    Private Sub LinkToEffectiveFileDetails()
-        Try
-            'Added code for DOP optimization
-            go = New BufferBlock(Of FolderPipeline.FolderWorkItem)(New DataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount})
-            ku2yQZ = New ActionBlock(Of FolderPipeline.FolderWorkItem)(New Func(Of FolderPipeline.FolderWorkItem, Task)(AddressOf pa), New ExecutionDataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
-            ' With PropagateCompletion set, completing go also completes ku2yQZ once the items
-            ' already queued have been handled.
-            go.LinkTo(ku2yQZ, New DataflowLinkOptions With {.PropagateCompletion = True})
-        Catch ex As Exception
-            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "LinkToEffectiveFileDetails")
-        End Try
-    End Sub
     ''' <summary>
     ''' A Nothing item is skipped. Errors are logged under a different label and are not rethrown,
     ''' so one failing folder does not stop the others.
@@ -425,7 +413,7 @@ Partial Public Class BuiltinReports
     Private Function SearchAuditFileDetails(ByVal objOptions As FolderPipeline.FolderWorkItem) As Task
         Try
             If IsNothing(objOptions) = False Then
-                mm(objOptions.ServerName, objOptions.FolderName, objOptions.blnHidePerm)
+                GetFileListedAuditPermission(objOptions.ServerName, objOptions.FolderName, objOptions.blnHidePerm)
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "TraverseAuditDetailsForPowerSearch")

@@ -37,7 +37,7 @@ Partial Public Class BuiltinReports
         Dim SeperatedAllowBasicPermissionsNI As List(Of String)
         Dim SeperatedDenyBasicPermissionsNI As List(Of String)
         Try
-            For Each Acetype In Acetypes
+            For Each Acetype As String In Acetypes
                 Dim strAllowBasicPermissionsforINDUN As String = String.Empty
                 If Not String.IsNullOrEmpty(SearchObjectSID) Then
 
@@ -173,10 +173,10 @@ Partial Public Class BuiltinReports
                     ExistingBasicDict.TryGetValue(strSID & BuiltinReports.ALLOW & "NI", sSIDAllowNI)
                     ExistingBasicDict.TryGetValue(strSID & BuiltinReports.DENY & "NI", sSIDDenyNI)
 
-                    sSIDAllow = CleanPermissionString(sSIDAllow)
-                    sSIDDeny = CleanPermissionString(sSIDDeny)
-                    sSIDAllowNI = CleanPermissionString(sSIDAllowNI)
-                    sSIDDenyNI = CleanPermissionString(sSIDDenyNI)
+                    sSIDAllow = RemoveDuplicatePermissions(sSIDAllow)
+                    sSIDDeny = RemoveDuplicatePermissions(sSIDDeny)
+                    sSIDAllowNI = RemoveDuplicatePermissions(sSIDAllowNI)
+                    sSIDDenyNI = RemoveDuplicatePermissions(sSIDDenyNI)
                     ComputeEffectivePermissions(sSIDAllow, sSIDDeny, strPermissioninfo)
 
                     ' The first-stage result is appended to the NI allow string. The second call
@@ -185,10 +185,10 @@ Partial Public Class BuiltinReports
                     sSIDAllowNI += strPermissioninfo
 
                     ComputeEffectivePermissions(sSIDAllowNI, sSIDDenyNI, strBasicPermissions)
-                    strBasicPermissions = CleanPermissionString(strBasicPermissions)
+                    strBasicPermissions = RemoveDuplicatePermissions(strBasicPermissions)
                     strPermissioninfo = ""
                     strPermissioninfo = strPermissioninfo & strBasicPermissions
-                    strPermissioninfo = CleanPermissionString(strPermissioninfo)
+                    strPermissioninfo = RemoveDuplicatePermissions(strPermissioninfo)
 
                     ' A string that is not a valid SID makes this constructor throw. The catch
                     ' then ends the whole loop, so later SIDs and the batched database insert
@@ -197,7 +197,7 @@ Partial Public Class BuiltinReports
                     Dim DoaminName As String = String.Empty
                     Dim IsGroupOrUser As String = String.Empty
                     Dim MemberList As New StringBuilder
-                    Call GetTrusteeDetails(Trustee, AssignedServerName, DoaminName, IsGroupOrUser, "")
+                    Call TranslateAccountSid(Trustee, AssignedServerName, DoaminName, IsGroupOrUser, "")
                     ' objEffective is shared class state. Clearing it for each SID keeps the
                     ' members of the previous group from being written under this one.
                     objEffective.Clear()
@@ -271,7 +271,7 @@ Partial Public Class BuiltinReports
                                 ' MemberType and SubGroupMembers only because the checks above add
                                 ' the five columns in that order to a table that starts with none.
                                 ' Reordering those blocks changes what is passed here.
-                                AddGroupMemberDetails(CStr(getgrpRow(dsum)(2)), CStr(getgrpRow(dsum)(3)), CStr(getgrpRow(dsum)(4)))
+                                WriteGroupMembersToList(CStr(getgrpRow(dsum)(2)), CStr(getgrpRow(dsum)(3)), CStr(getgrpRow(dsum)(4)))
 
                             Next
 
@@ -306,7 +306,7 @@ Partial Public Class BuiltinReports
                     If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
                         ' When this holds, a row with blank permission text is written in addition
                         ' to the row from the check below, so one SID can yield two rows.
-                        If boolArrElemntIsFull(strSplitterNI) Then
+                        If IsFullControlPermission(strSplitterNI) Then
                             If objEffective.Count > 0 Then
                                 For Each suBmember In objEffective
                                     ' Members, Type and SubGroup are late-bound on Object items
@@ -315,10 +315,10 @@ Partial Public Class BuiltinReports
                                     dataTableMembers = suBmember.Members
                                     DtypeForGrpobtained = suBmember.Type
                                     ObjSubgrp = suBmember.SubGroup
-                                    storeMemberInfoFile(OutputFolderPath, AssignedServerName, strObject, strServer, strSharePath, DoaminName, "", "", "", "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, False, "")
+                                    StoreEffectivePermissionForUserOLEDB(OutputFolderPath, AssignedServerName, strObject, strServer, strSharePath, DoaminName, "", "", "", "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, False, "")
                                 Next
                             Else
-                                storeMemberInfoFile(OutputFolderPath, AssignedServerName, strObject, strServer, strSharePath, DoaminName, "", "", "", "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, False, "")
+                                StoreEffectivePermissionForUserOLEDB(OutputFolderPath, AssignedServerName, strObject, strServer, strSharePath, DoaminName, "", "", "", "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, False, "")
                             End If
                         End If
                         If IsFullControlPermission(strSplitterNI) Then
@@ -327,10 +327,10 @@ Partial Public Class BuiltinReports
                                     dataTableMembers = suBmember.Members
                                     DtypeForGrpobtained = suBmember.Type
                                     ObjSubgrp = suBmember.SubGroup
-                                    storeMemberInfoFile(OutputFolderPath, AssignedServerName, strObject, strServer, strSharePath, DoaminName, "Full control", "", "", "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, False, "")
+                                    StoreEffectivePermissionForUserOLEDB(OutputFolderPath, AssignedServerName, strObject, strServer, strSharePath, DoaminName, "Full control", "", "", "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, False, "")
                                 Next
                             Else
-                                storeMemberInfoFile(OutputFolderPath, AssignedServerName, strObject, strServer, strSharePath,
+                                StoreEffectivePermissionForUserOLEDB(OutputFolderPath, AssignedServerName, strObject, strServer, strSharePath,
                                            DoaminName, "Full control", "", "", "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, False, "")
                             End If
                         Else
@@ -340,28 +340,28 @@ Partial Public Class BuiltinReports
                                     DtypeForGrpobtained = suBmember.Type
                                     ObjSubgrp = suBmember.SubGroup
 
-                                    storeMemberInfoFile(OutputFolderPath, AssignedServerName, strObject, strServer, strSharePath,
+                                    StoreEffectivePermissionForUserOLEDB(OutputFolderPath, AssignedServerName, strObject, strServer, strSharePath,
                                                                       DoaminName, MemberList.ToString(), "", "", "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, False, "")
                                 Next
                             Else
-                                storeMemberInfoFile(OutputFolderPath, AssignedServerName, strObject, strServer, strSharePath,
+                                StoreEffectivePermissionForUserOLEDB(OutputFolderPath, AssignedServerName, strObject, strServer, strSharePath,
                                                DoaminName, MemberList.ToString(), "", "", "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, False, "")
                             End If
 
                         End If
                     ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                        If boolArrElemntIsFull(strSplitterNI) Then
+                        If IsFullControlPermission(strSplitterNI) Then
                             If objEffective.Count > 0 Then
                                 For Each suBmember In objEffective
                                     dataTableMembers = suBmember.Members
                                     DtypeForGrpobtained = suBmember.Type
                                     ObjSubgrp = suBmember.SubGroup
 
-                                    subLocationUpdateQuery(OutputFolderPath, AssignedServerName, strObject, strServer,
+                                    StoreEffectivePermissionForUser(OutputFolderPath, AssignedServerName, strObject, strServer,
                                                                              strSharePath, DoaminName, "", "", "", IsGroupOrUser, "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, subRowquery)
                                 Next
                             Else
-                                subLocationUpdateQuery(OutputFolderPath, AssignedServerName, strObject, strServer,
+                                StoreEffectivePermissionForUser(OutputFolderPath, AssignedServerName, strObject, strServer,
                                                                              strSharePath, DoaminName, "", "", "", IsGroupOrUser, "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, subRowquery)
                             End If
                         End If
@@ -371,11 +371,11 @@ Partial Public Class BuiltinReports
                                     dataTableMembers = suBmember.Members
                                     DtypeForGrpobtained = suBmember.Type
                                     ObjSubgrp = suBmember.SubGroup
-                                    subLocationUpdateQuery(OutputFolderPath, AssignedServerName, strObject, strServer,
+                                    StoreEffectivePermissionForUser(OutputFolderPath, AssignedServerName, strObject, strServer,
                                                                              strSharePath, DoaminName, "Full control", "", "", IsGroupOrUser, "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, subRowquery)
                                 Next
                             Else
-                                subLocationUpdateQuery(OutputFolderPath, AssignedServerName, strObject, strServer,
+                                StoreEffectivePermissionForUser(OutputFolderPath, AssignedServerName, strObject, strServer,
                                                                             strSharePath, DoaminName, "Full control", "", "", IsGroupOrUser, "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, subRowquery)
                             End If
                         Else
@@ -384,11 +384,11 @@ Partial Public Class BuiltinReports
                                     dataTableMembers = suBmember.Members
                                     DtypeForGrpobtained = suBmember.Type
                                     ObjSubgrp = suBmember.SubGroup
-                                    subLocationUpdateQuery(OutputFolderPath, AssignedServerName, strObject, strServer,
+                                    StoreEffectivePermissionForUser(OutputFolderPath, AssignedServerName, strObject, strServer,
                                                                              strSharePath, DoaminName, MemberList.ToString(), "", "", IsGroupOrUser, "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, subRowquery)
                                 Next
                             Else
-                                subLocationUpdateQuery(OutputFolderPath, AssignedServerName, strObject, strServer,
+                                StoreEffectivePermissionForUser(OutputFolderPath, AssignedServerName, strObject, strServer,
                                                                              strSharePath, DoaminName, MemberList.ToString(), "", "", IsGroupOrUser, "Explicitly assigned group", dataTableMembers, DtypeForGrpobtained, ObjSubgrp, subRowquery)
                             End If
                         End If
@@ -401,7 +401,7 @@ Partial Public Class BuiltinReports
                 Dim subData As String = String.Empty
                 If subRowquery.Count > 0 Then
                     subData = String.Join(";", subRowquery.ToArray())
-                    Call subLocationInsertQuery(OutputFolderPath, subData)
+                    Call WriteBulkEffectivePermissionAsSQLServer(OutputFolderPath, subData)
                 End If
 
             End If

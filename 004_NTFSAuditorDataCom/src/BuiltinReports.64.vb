@@ -23,7 +23,7 @@ Partial Public Class BuiltinReports
         Dim strFolderPath As String = System.String.Empty
         Try
             If ADConnectionManager.BackEndDatabase = 0 Then
-                jp(strFullFolderPath, strFolderPath, blnTrimPath)
+                GetLocationPath(strFullFolderPath, strFolderPath, blnTrimPath)
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     If blnTrimPath = True Then
                         ' Only the SecFolderPath column is shortened. For example, a 300-character
@@ -96,7 +96,7 @@ Partial Public Class BuiltinReports
         Dim strSelectQuery As String = System.String.Empty
         Dim strFolderPath As String = System.String.Empty
         Try
-            jp(strFullFolderPath, strFolderPath, blnTrimPath)
+            GetLocationPath(strFullFolderPath, strFolderPath, blnTrimPath)
             strSelectQuery = "SELECT * FROM [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & " Where 1=2"
             If HfayH.HYMIw.OpenSQLConnection(objConnection, ADConnectionManager.GetSQLDBName()) Then
                 strInsertQuery = "Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & "([Host Name],[SecShareName],[SecFolderName],[SecFolderPath],[User Name],[Security] ,[Inherited],[Apply To],[Access Type],[Account Type],[Members],[Member Type],[Sub-Group Members],[Object Type],[FullFolderPath]) values (@HostName,@SecShareName,@SecFolderName,@SecFolderPath,@UserName,@Security,@Inherited,@ApplyTo,@AccessType,@AccountType,@Members,@MemberType,@SubGroupMembers,@ObjectType,@FullFolderPath)"
@@ -264,14 +264,14 @@ Partial Public Class BuiltinReports
             ' With an empty domain name no lookup is done, and AssignedDomainController keeps
             ' whatever value it had before.
             If Not String.IsNullOrEmpty(strDomainName) AndAlso Not blnSameDomain Then
-                AssignedDomainController = ahSrJ(strDomainName, objDomainEntry, udtDomainInfo, blnDomainFlag, objDomainSearcher, blnDomainFound, objDomainResult, objDomainExtra)
+                AssignedDomainController = GetDomainController(strDomainName, objDomainEntry, udtDomainInfo, blnDomainFlag, objDomainSearcher, blnDomainFound, objDomainResult, objDomainExtra)
                 ' A missing domain controller is only logged, and the scan still runs.
                 If AssignedDomainController = System.String.Empty Then WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "GetVulnerabiltiesSubFolderForBrokenInheritance")
             End If
             ' The share root is always processed first. The loops below skip any entry equal to
             ' ep, ordinal and case-sensitive, so the root is not stored twice.
-            il(ep, ep, "", False, False)
-            nm(strServerName, ep, blnHideIdenticalPermissions, strDomainName)
+            ShowDetailedProgressTrack(ep, ep, "", False, False)
+            GetFolderObjectPermissionsForBrokenInheritance(strServerName, ep, blnHideIdenticalPermissions, strDomainName)
             ' The two branches differ only in the full-traversal call. The level-based modes use
             ' the same helpers in both.
             If IncludeFile = True Then
@@ -287,28 +287,28 @@ Partial Public Class BuiltinReports
                             fsTfN = True
                             Exit Sub
                         End If
-                        il(ep, strFileFolder, "", False, False)
-                        If Not String.Equals(strFileFolder, ep) Then nm(strServerName, strFileFolder, blnHideIdenticalPermissions, strDomainName)
+                        ShowDetailedProgressTrack(ep, strFileFolder, "", False, False)
+                        If Not String.Equals(strFileFolder, ep) Then GetFolderObjectPermissionsForBrokenInheritance(strServerName, strFileFolder, blnHideIdenticalPermissions, strDomainName)
                     Next
                 ElseIf lngSubFolderLevel <> 0 Or IncludeLeaf = True Then
                     ' The first True option wins, in the order Upto, Onlyon, After, Leaf. If none
                     ' is True the list stays empty and only the root has been processed.
                     If IncludeUpto = True Then
-                        oo(strShareFolderPath, 0, lstFolders)
+                        ProcessSVFoldersUptoNLevels(strShareFolderPath, 0, lstFolders)
                     ElseIf IncludeOnlyon = True Then
-                        om(strShareFolderPath, 0, lstFolders)
+                        ProcessSVFoldersOnlyNLevels(strShareFolderPath, 0, lstFolders)
                     ElseIf IncludeAfter = True Then
-                        ol(strShareFolderPath, 0, lstFolders)
+                        ProcessSVFolderAfterNLevles(strShareFolderPath, 0, lstFolders)
                     ElseIf IncludeLeaf = True Then
-                        yYYSR(strShareFolderPath, lstFolders)
+                        ProcessSVFolderLeafNLevels(strShareFolderPath, lstFolders)
                     End If
                     For Each strFileLevelFolder In lstFolders
                         If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
                             fsTfN = True
                             Exit Sub
                         End If
-                        il(ep, strFileLevelFolder, "", False, False)
-                        If Not String.Equals(strFileLevelFolder, ep) Then nm(strServerName, strFileLevelFolder, blnHideIdenticalPermissions, strDomainName)
+                        ShowDetailedProgressTrack(ep, strFileLevelFolder, "", False, False)
+                        If Not String.Equals(strFileLevelFolder, ep) Then GetFolderObjectPermissionsForBrokenInheritance(strServerName, strFileLevelFolder, blnHideIdenticalPermissions, strDomainName)
                     Next
                 End If
             Else
@@ -319,26 +319,26 @@ Partial Public Class BuiltinReports
                             fsTfN = True
                             Exit Sub
                         End If
-                        il(ep, strFolder, "", False, False)
-                        If Not String.Equals(strFolder, ep) Then nm(strServerName, strFolder, blnHideIdenticalPermissions, strDomainName)
+                        ShowDetailedProgressTrack(ep, strFolder, "", False, False)
+                        If Not String.Equals(strFolder, ep) Then GetFolderObjectPermissionsForBrokenInheritance(strServerName, strFolder, blnHideIdenticalPermissions, strDomainName)
                     Next
                 ElseIf lngSubFolderLevel <> 0 Or IncludeLeaf = True Then
                     If IncludeUpto = True Then
-                        oo(strShareFolderPath, 0, lstFolders)
+                        ProcessSVFoldersUptoNLevels(strShareFolderPath, 0, lstFolders)
                     ElseIf IncludeOnlyon = True Then
-                        om(strShareFolderPath, 0, lstFolders)
+                        ProcessSVFoldersOnlyNLevels(strShareFolderPath, 0, lstFolders)
                     ElseIf IncludeAfter = True Then
-                        ol(strShareFolderPath, 0, lstFolders)
+                        ProcessSVFolderAfterNLevles(strShareFolderPath, 0, lstFolders)
                     ElseIf IncludeLeaf = True Then
-                        yYYSR(strShareFolderPath, lstFolders)
+                        ProcessSVFolderLeafNLevels(strShareFolderPath, lstFolders)
                     End If
                     For Each strLevelFolder In lstFolders
                         If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
                             fsTfN = True
                             Exit Sub
                         End If
-                        il(ep, strLevelFolder, "", False, False)
-                        If Not String.Equals(strLevelFolder, ep) Then nm(strServerName, strLevelFolder, blnHideIdenticalPermissions, strDomainName)
+                        ShowDetailedProgressTrack(ep, strLevelFolder, "", False, False)
+                        If Not String.Equals(strLevelFolder, ep) Then GetFolderObjectPermissionsForBrokenInheritance(strServerName, strLevelFolder, blnHideIdenticalPermissions, strDomainName)
                     Next
                 End If
             End If

@@ -87,17 +87,17 @@ Partial Public Class BuiltinReports
 
         Try
 
-            ' The share name is taken from tUncPath, the root being scanned, while strShareName
+            ' The share name is taken from strShareUNCPath, the root being scanned, while strShareName
             ' below comes from the folder being examined.
-            strShareFolderName = GetShareFolderNameFromUNCPath(tUncPath)
+            strShareFolderName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strShareFolderName = IO.Path.GetFileName(strShareFolderName)
-            GetSitePathFromFolderPath(strSubFolderPath, strSitePath)
+            GetLocationPath(strSubFolderPath, strSitePath)
 
             ' When the folder is the share root itself, the UNC path is used as it is. Otherwise
             ' sharePath is built from the parent directory of the share-relative path, with the
             ' leading \\ restored.
-            If String.Equals(tUncPath, strSubFolderPath) Then
-                sharePath = tUncPath
+            If String.Equals(strShareUNCPath, strSubFolderPath) Then
+                sharePath = strShareUNCPath
                 strShareName = GetShareFolderNameFromUNCPath(strSubFolderPath)
                 strShareName = IO.Path.GetFileName(strShareName)
             Else
@@ -135,7 +135,7 @@ Partial Public Class BuiltinReports
             End If
             ' The per-ACE detail rows are written only when the ACE list call returns True for
             ' this folder.
-            If VulnerabilitiesACEListForBrokenInheritance(MainTable, strFilePath, strShareFolderName, strShareName, strSubFolderPath, str, "", "", False) Then
+            If StoreFolderProperties(MainTable, strFilePath, strShareFolderName, strShareName, strSubFolderPath, str, "", "", False) Then
                 VulnerabilitiesListForBrokenInheritance(strShareFolderName, strShareName, strSubFolderPath, strFilePath, str, declareDomain)
             End If
 
@@ -150,7 +150,7 @@ Partial Public Class BuiltinReports
             If IncludeErrorDetails AndAlso Not String.IsNullOrEmpty(strErrorMessage) Then
                 ' For the Jet backend the stored text is shortened before the error suffix is
                 ' added, because Jet text fields hold at most 255 characters.
-                If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndType.Jet) Then
+                If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     ' This is an exact text match, so a localized or reworded framework message is
                     ' kept in full.
                     If String.Equals(strErrorMessage, "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters.") Then
@@ -170,8 +170,8 @@ Partial Public Class BuiltinReports
 
                 ' In error rows each name gets the message appended as " <message> ". The last
                 ' argument True marks the row as an error row.
-                VulnerabilitiesACEListForBrokenInheritance(MainTable, strFilePath, strShareFolderName & " " & "<" & strErrorMessage & ">" & " ", strShareName & " " & "<" & strErrorMessage & ">" & " ", strSubFolderPath & " " & "<" & strErrorMessage & ">" & " ", str, "", PerType, True)
-                VulnerabilitiesListMainFolderForBrokenInheritance(strMainTableName, strFilePath, strShareFolderName & " " & "<" & strErrorMessage & ">" & " ", strShareName & " " & "<" & strErrorMessage & ">" & " ", strSubFolderPath & " " & "<" & strErrorMessage & ">" & " ", PerType, strACEPermission, strIsInherited, strApplyTo, strACEType, "", "", "", "", "", "", strSitePath, True, "")
+                StoreFolderProperties(MainTable, strFilePath, strShareFolderName & " " & "<" & strErrorMessage & ">" & " ", strShareName & " " & "<" & strErrorMessage & ">" & " ", strSubFolderPath & " " & "<" & strErrorMessage & ">" & " ", str, "", PerType, True)
+                StoreACEDetailsForSecurityVulnerabilities(strMainTableName, strFilePath, strShareFolderName & " " & "<" & strErrorMessage & ">" & " ", strShareName & " " & "<" & strErrorMessage & ">" & " ", strSubFolderPath & " " & "<" & strErrorMessage & ">" & " ", PerType, strACEPermission, strIsInherited, strApplyTo, strACEType, "", "", "", "", "", "", strSitePath, True, "")
             End If
         Finally
             objDACL = Nothing : objAuthRules = Nothing
@@ -238,11 +238,11 @@ Partial Public Class BuiltinReports
             If Not String.IsNullOrEmpty(txtCancel.Text.Trim) Then
                 tBoolCancel = True
             End If
-            GetSitePathFromFolderPath(strSubFolderPath, strSitePath)
+            GetLocationPath(strSubFolderPath, strSitePath)
             ' Both explicit and inherited rules are read here, whatever ExcludeInheritance is set
             ' to, so that inherited entries can be detected.
             objAuthRules = objDACL.GetAccessRules(True, True, GetType(SecurityIdentifier))
-            strRootShareName = GetShareFolderNameFromUNCPath(tUncPath)
+            strRootShareName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strRootShareName = IO.Path.GetFileName(strRootShareName)
             ' This collects the account names of all inherited rules into lstInheritedAccounts.
             GetExplicitAccessControlEntry(objAuthRules, strServerName, lstInheritedAccounts)
@@ -251,9 +251,9 @@ Partial Public Class BuiltinReports
             ' is broken. A folder with no rules at all gives no rows either.
             If lstInheritedAccounts.Count = 0 Then
                 For Each rule As FileSystemAccessRule In objAuthRules
-                    GetAccountDetailsFromSid(rule.IdentityReference, strServerName, strUserName, strAccountType, "")
+                    TranslateAccountSid(rule.IdentityReference, strServerName, strUserName, strAccountType, "")
                     bIsExplicit = False
-                    strPermissions = getFilesystemRightsAndPermission(rule.FileSystemRights, bIsExplicit, activePermissions)
+                    strPermissions = InterpretAccessMaskBasicRights(rule.FileSystemRights, bIsExplicit, activePermissions)
                     strApplyTo = GetApplyTo(rule.InheritanceFlags, rule.PropagationFlags, strSubFolderPath)
                     If rule.IsInherited = True Then
                         strIsInherited = YES
@@ -360,7 +360,7 @@ Partial Public Class BuiltinReports
                         ' only entries added by this lookup are turned into rows below.
                         If IsSubGroupMemberAvailable = True Then
                             For intBFb = 0 To dtrMemDetails.Length - 1
-                                getVulnerabilitiesSubGroupMembersDetails(dtrMemDetails(intBFb)(2), dtrMemDetails(intBFb)(3), dtrMemDetails(intBFb)(4))
+                                WriteGroupMembersToList(dtrMemDetails(intBFb)(2), dtrMemDetails(intBFb)(3), dtrMemDetails(intBFb)(4))
                             Next
                         Else
                             strNewMemberName = strUserName
@@ -409,13 +409,13 @@ Partial Public Class BuiltinReports
                                 SubGroupMembers = objMemGroupDetails.Members
                                 memberType = objMemGroupDetails.Type
                                 subGroup = objMemGroupDetails.SubGroup
-                                VulnerabilitiesListMainFolderForBrokenInheritance(strMainTableName, AssignedServerName, strRootShareName, strShareFolderName, strSubFolderPath, strUserName, sb.ToString(), strIsInherited, strApplyTo, strACEPermission, strACEType, strMemberType, sbAllowedPermission.ToString(), SubGroupMembers.ToString(), memberType.ToString(), subGroup.ToString(), strSitePath, False, "")
+                                StoreACEDetailsForSecurityVulnerabilities(strMainTableName, AssignedServerName, strRootShareName, strShareFolderName, strSubFolderPath, strUserName, sb.ToString(), strIsInherited, strApplyTo, strACEPermission, strACEType, strMemberType, sbAllowedPermission.ToString(), SubGroupMembers.ToString(), memberType.ToString(), subGroup.ToString(), strSitePath, False, "")
                             Next
                         Else
-                            VulnerabilitiesListMainFolderForBrokenInheritance(strMainTableName, AssignedServerName, strRootShareName, strShareFolderName, strSubFolderPath, strUserName, sb.ToString(), strIsInherited, strApplyTo, strACEPermission, strACEType, strMemberType, sbAllowedPermission.ToString(), SubGroupMembers.ToString(), memberType.ToString(), subGroup.ToString(), strSitePath, False, "")
+                            StoreACEDetailsForSecurityVulnerabilities(strMainTableName, AssignedServerName, strRootShareName, strShareFolderName, strSubFolderPath, strUserName, sb.ToString(), strIsInherited, strApplyTo, strACEPermission, strACEType, strMemberType, sbAllowedPermission.ToString(), SubGroupMembers.ToString(), memberType.ToString(), subGroup.ToString(), strSitePath, False, "")
                         End If
                     Else
-                        VulnerabilitiesListMainFolderForBrokenInheritance(strMainTableName, AssignedServerName, strRootShareName, strShareFolderName, strSubFolderPath, strUserName, sb.ToString(), strIsInherited, strApplyTo, strACEPermission, strACEType, strMemberType, sbAllowedPermission.ToString(), SubGroupMembers.ToString(), memberType.ToString(), subGroup.ToString(), strSitePath, False, "")
+                        StoreACEDetailsForSecurityVulnerabilities(strMainTableName, AssignedServerName, strRootShareName, strShareFolderName, strSubFolderPath, strUserName, sb.ToString(), strIsInherited, strApplyTo, strACEPermission, strACEType, strMemberType, sbAllowedPermission.ToString(), SubGroupMembers.ToString(), memberType.ToString(), subGroup.ToString(), strSitePath, False, "")
                     End If
                     ' These are reset per rule so that member values do not carry over into the
                     ' next rule's row.
@@ -444,7 +444,7 @@ Partial Public Class BuiltinReports
         Dim strUserName As String = ""
         Try
             For Each rule As FileSystemAccessRule In objAuthRules
-                GetAccountDetailsFromSid(rule.IdentityReference, strServerName, strUserName, "", "")
+                TranslateAccountSid(rule.IdentityReference, strServerName, strUserName, "", "")
                 ' Only inherited rules add a name. An empty list therefore means every rule on the
                 ' folder is explicit.
                 If rule.IsInherited Then
@@ -534,8 +534,8 @@ Partial Public Class BuiltinReports
             End If
 
             ' The root folder is always listed first, even when no subfolders are found.
-            AddRow_strSSubfolderPathColl(strNewSubFolderName, strNewSubFolderName, "", False, False)
-            Add_To_objSSubFolderPathsColl(strServerName, strNewSubFolderName, blnIsTopRootFolders, declareDomain)
+            ShowDetailedProgressTrack(strNewSubFolderName, strNewSubFolderName, "", False, False)
+            GetFolderObjectPermissionsForBrokenInheritance(strServerName, strNewSubFolderName, blnIsTopRootFolders, declareDomain)
             If IncludeFile = True Then
                 ' A shared folder at level 0, outside leaf mode, is walked completely. Otherwise
                 ' the level options decide, in the order Upto, Onlyon, After, Leaf. A folder that
@@ -549,32 +549,32 @@ Partial Public Class BuiltinReports
                             tBoolCancel = True
                             Exit Sub
                         End If
-                        AddRow_strSSubfolderPathColl(strNewSubFolderName, sFolder, "", False, False)
+                        ShowDetailedProgressTrack(strNewSubFolderName, sFolder, "", False, False)
                         ' The root was added to the paths collection before the loop, so it is
                         ' skipped here to avoid a second entry. The row collection above still
                         ' receives it.
                         If Not String.Equals(sFolder, strNewSubFolderName) Then
-                            Add_To_objSSubFolderPathsColl(strServerName, sFolder, blnIsTopRootFolders, declareDomain)
+                            GetFolderObjectPermissionsForBrokenInheritance(strServerName, sFolder, blnIsTopRootFolders, declareDomain)
                         End If
                     Next
                 ElseIf subFolderLevel <> 0 Or IncludeLeaf = True Then
                     If IncludeUpto = True Then
-                        GetSubFoldersAccordingtoSubFolderLevel(strMainFolderName, 0, Subfolders)
+                        ProcessSVFoldersUptoNLevels(strMainFolderName, 0, Subfolders)
                     ElseIf IncludeOnlyon = True Then
-                        GetSubFoldersOnlyon(strMainFolderName, 0, Subfolders)
+                        ProcessSVFoldersOnlyNLevels(strMainFolderName, 0, Subfolders)
                     ElseIf IncludeAfter = True Then
-                        GetSubFoldersAfteron(strMainFolderName, 0, Subfolders)
+                        ProcessSVFolderAfterNLevles(strMainFolderName, 0, Subfolders)
                     ElseIf IncludeLeaf = True Then
-                        GetLastlevelFolderInfo(strMainFolderName, Subfolders)
+                        ProcessSVFolderLeafNLevels(strMainFolderName, Subfolders)
                     End If
                     For Each sFolder In Subfolders
                         If Not String.IsNullOrEmpty(txtCancel.Text.Trim) Then
                             tBoolCancel = True
                             Exit Sub
                         End If
-                        AddRow_strSSubfolderPathColl(strNewSubFolderName, sFolder, "", False, False)
+                        ShowDetailedProgressTrack(strNewSubFolderName, sFolder, "", False, False)
                         If Not String.Equals(sFolder, strNewSubFolderName) Then
-                            Add_To_objSSubFolderPathsColl(strServerName, sFolder, blnIsTopRootFolders, declareDomain)
+                            GetFolderObjectPermissionsForBrokenInheritance(strServerName, sFolder, blnIsTopRootFolders, declareDomain)
                         End If
                     Next
                 End If
@@ -588,30 +588,30 @@ Partial Public Class BuiltinReports
                         End If
                         ' This branch adds two rows per folder, one with the folder name alone and
                         ' one with the full path.
-                        AddRow_strSSubfolderPathColl(strNewSubFolderName, System.IO.Path.GetFileName(sFolder), "", False, False)
-                        AddRow_strSSubfolderPathColl(strNewSubFolderName, sFolder, "", False, False)
+                        ShowDetailedProgressTrack(strNewSubFolderName, System.IO.Path.GetFileName(sFolder), "", False, False)
+                        ShowDetailedProgressTrack(strNewSubFolderName, sFolder, "", False, False)
                         If Not String.Equals(sFolder, strNewSubFolderName) Then
-                            Add_To_objSSubFolderPathsColl(strServerName, sFolder, blnIsTopRootFolders, declareDomain)
+                            GetFolderObjectPermissionsForBrokenInheritance(strServerName, sFolder, blnIsTopRootFolders, declareDomain)
                         End If
                     Next
                 ElseIf subFolderLevel <> 0 Or IncludeLeaf = True Then
                     If IncludeUpto = True Then
-                        GetSubFoldersAccordingtoSubFolderLevel(strMainFolderName, 0, Subfolders)
+                        ProcessSVFoldersUptoNLevels(strMainFolderName, 0, Subfolders)
                     ElseIf IncludeOnlyon = True Then
-                        GetSubFoldersOnlyon(strMainFolderName, 0, Subfolders)
+                        ProcessSVFoldersOnlyNLevels(strMainFolderName, 0, Subfolders)
                     ElseIf IncludeAfter = True Then
-                        GetSubFoldersAfteron(strMainFolderName, 0, Subfolders)
+                        ProcessSVFolderAfterNLevles(strMainFolderName, 0, Subfolders)
                     ElseIf IncludeLeaf = True Then
-                        GetLastlevelFolderInfo(strMainFolderName, Subfolders)
+                        ProcessSVFolderLeafNLevels(strMainFolderName, Subfolders)
                     End If
                     For Each sFolder In Subfolders
                         If txtCancel IsNot Nothing AndAlso Not String.IsNullOrEmpty(txtCancel.Text.Trim) Then
                             tBoolCancel = True
                             Exit Sub
                         End If
-                        AddRow_strSSubfolderPathColl(strNewSubFolderName, sFolder, "", False, False)
+                        ShowDetailedProgressTrack(strNewSubFolderName, sFolder, "", False, False)
                         If Not String.Equals(sFolder, strNewSubFolderName) Then
-                            Add_To_objSSubFolderPathsColl(strServerName, sFolder, blnIsTopRootFolders, declareDomain)
+                            GetFolderObjectPermissionsForBrokenInheritance(strServerName, sFolder, blnIsTopRootFolders, declareDomain)
                         End If
                     Next
                 End If

@@ -88,21 +88,21 @@ Partial Public Class BuiltinReports
             ' which is what makes the cast to SecurityIdentifier in the loop valid.
             accessRules = folderSecurity.GetAccessRules(True, True, GetType(SecurityIdentifier))
 
-            ' The share name is taken from bjj, not from folderPath. Path.GetFileName keeps
+            ' The share name is taken from strShareUNCPath, not from folderPath. Path.GetFileName keeps
             ' only the text after the last separator, so a value ending in a separator yields
             ' an empty share name.
-            shareName = GetShareFolderNameFromUNCPath(bjj)
+            shareName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             shareName = System.IO.Path.GetFileName(shareName)
 
             For Each accessRule As FileSystemAccessRule In accessRules
 
-                iw(CType(accessRule.IdentityReference, SecurityIdentifier), serverName, accountName, accountType, "")
+                TranslateAccountSid(CType(accessRule.IdentityReference, SecurityIdentifier), serverName, accountName, accountType, "")
 
                 ' Reset for every rule so a True left over from the previous rule cannot
                 ' choose the special-permission branch further down.
                 isSpecialPermission = False
 
-                permissionName = km(accessRule.FileSystemRights, isSpecialPermission, specialPermissions)
+                permissionName = InterpretAccessMaskBasicRights(accessRule.FileSystemRights, isSpecialPermission, specialPermissions)
 
                 ' Both flag enums only use values 0 to 3, so the CShort conversions cannot
                 ' overflow.
@@ -124,13 +124,13 @@ Partial Public Class BuiltinReports
 
                 If (accountType = "Alias") Or (accountType = "Group") Then
                     objectTypeText = "Group"
-                    objectTypeValue = mGlob.ObjectType.GROUPS
+                    objectTypeValue = mGlob.ObjectType.Group
                 ElseIf accountType = "User" Then
                     objectTypeText = "User"
-                    objectTypeValue = mGlob.ObjectType.USERS
+                    objectTypeValue = mGlob.ObjectType.User
                 ElseIf accountType = "Well Known Sid" Then
                     objectTypeText = "Well Known Sid"
-                    objectTypeValue = mGlob.ObjectType.WELL_KNOWN_ACCOUNT
+                    objectTypeValue = mGlob.ObjectType.WellKnownSid
                 End If
 
                 'code added for Object Status.
@@ -150,7 +150,7 @@ Partial Public Class BuiltinReports
                     ' The account status is only looked up when a domain controller is known.
                     ' Otherwise the object type stays plain "User" with no state suffix.
                     If Not String.IsNullOrEmpty(AssignedDomainController) Then
-                        jg(accountName, resolvedAccountName)
+                        GetUserADsPath(accountName, resolvedAccountName)
 
                         'here we getting account name,hence proceed.
                         If Not String.IsNullOrEmpty(resolvedAccountName) Then
@@ -244,7 +244,7 @@ Partial Public Class BuiltinReports
                             ' The values are read by column index, not by name. Any column
                             ' placed ahead of ServerName or UserName would shift these indexes
                             ' onto the wrong values.
-                            CRpFLZ(CStr(matchedRows(rowIndex)(2)), CStr(matchedRows(rowIndex)(3)), CStr(matchedRows(rowIndex)(4)))
+                            WriteGroupMembersToList(CStr(matchedRows(rowIndex)(2)), CStr(matchedRows(rowIndex)(3)), CStr(matchedRows(rowIndex)(4)))
                         Next
                     Else
                         ' The member list starts empty before GetMemberInformation is called
@@ -298,15 +298,15 @@ Partial Public Class BuiltinReports
                             memberName = groupMember.Members
                             memberType = groupMember.Type
                             subGroupName = groupMember.SubGroup
-                            ni(MtFKiZ, AssignedServerName, shareName, displayPath, folderPath, accountName, permissionBuilder.ToString, inherited, applyTo, _
+                            StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, shareName, displayPath, folderPath, accountName, permissionBuilder.ToString, inherited, applyTo, _
                                objectTypeText, accessType, accountState, appendBuilder.ToString(), memberName.ToString, memberType.ToString, subGroupName.ToString, permissionText, False, "")
                         Next
                     Else
-                        ni(MtFKiZ, AssignedServerName, shareName, displayPath, folderPath, accountName, permissionBuilder.ToString, inherited, applyTo, _
+                        StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, shareName, displayPath, folderPath, accountName, permissionBuilder.ToString, inherited, applyTo, _
                            objectTypeText, accessType, accountState, appendBuilder.ToString(), memberName.ToString, memberType.ToString, subGroupName.ToString, permissionText, False, "")
                     End If
                 Else
-                    ni(MtFKiZ, AssignedServerName, shareName, displayPath, folderPath, accountName, permissionBuilder.ToString, inherited, applyTo, _
+                    StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, shareName, displayPath, folderPath, accountName, permissionBuilder.ToString, inherited, applyTo, _
                        objectTypeText, accessType, accountState, appendBuilder.ToString(), memberName.ToString, memberType.ToString, subGroupName.ToString, permissionText, False, "")
                 End If
                 ef.Clear()
