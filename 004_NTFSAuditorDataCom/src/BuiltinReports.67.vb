@@ -234,7 +234,7 @@ Partial Public Class BuiltinReports
                 ' ends the run here.
                 If fsTfN = False Then
                     strSerMName = GetServerNameFromUNCPath(varShareFoldersList(intCnt))
-                    fo = nk(ReportId)
+                    fo = GetExceptionalPermissions4DenyAccess(ReportId)
                     ' These shared settings must be assigned before the traversal call, because
                     ' the traversal reads them rather than taking them as parameters.
                     IncludeUpto = varEnumIncludeUptoList(intCnt)
@@ -329,13 +329,13 @@ Partial Public Class BuiltinReports
                     Next
                 ElseIf (lngSubFolderError <> 0) Or IncludeLeaf Then
                     If IncludeUpto Then
-                        oo(strObjectPath, 0, strSubFolders)
+                        ProcessSVFoldersUptoNLevels(strObjectPath, 0, strSubFolders)
                     ElseIf IncludeOnlyon Then
-                        om(strObjectPath, 0, strSubFolders)
+                        ProcessSVFoldersOnlyNLevels(strObjectPath, 0, strSubFolders)
                     ElseIf IncludeAfter Then
-                        ol(strObjectPath, 0, strSubFolders)
+                        ProcessSVFolderAfterNLevles(strObjectPath, 0, strSubFolders)
                     ElseIf IncludeLeaf Then
-                        yYYSR(strObjectPath, strSubFolders)
+                        ProcessSVFolderLeafNLevels(strObjectPath, strSubFolders)
                     End If
                     For Each ssFolder In strSubFolders
                         If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
@@ -363,13 +363,13 @@ Partial Public Class BuiltinReports
                     Next
                 ElseIf (lngSubFolderError <> 0) Or IncludeLeaf Then
                     If IncludeUpto Then
-                        oo(strObjectPath, 0, strSubFolders)
+                        ProcessSVFoldersUptoNLevels(strObjectPath, 0, strSubFolders)
                     ElseIf IncludeOnlyon Then
-                        om(strObjectPath, 0, strSubFolders)
+                        ProcessSVFoldersOnlyNLevels(strObjectPath, 0, strSubFolders)
                     ElseIf IncludeAfter Then
-                        ol(strObjectPath, 0, strSubFolders)
+                        ProcessSVFolderAfterNLevles(strObjectPath, 0, strSubFolders)
                     ElseIf IncludeLeaf Then
-                        yYYSR(strObjectPath, strSubFolders)
+                        ProcessSVFolderLeafNLevels(strObjectPath, strSubFolders)
                     End If
                     For Each ssFolder In strSubFolders
                         If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
@@ -458,7 +458,7 @@ Partial Public Class BuiltinReports
             If StoreFolderProperties(MainTable, strServerName, strShareName, strUserWithDomain, strFolderpath, strFolderacRules, "", "", False) Then
 
                 ' Only runs when the MainTable write returns True.
-                ns(strShareName, strUserWithDomain, strFolderpath, strServerName, strFolderacRules, strDomainName)
+                GetVulnerabilitiesForDestructiveAccess(strShareName, strUserWithDomain, strFolderpath, strServerName, strFolderacRules, strDomainName)
             End If
 
         Catch ex As Exception

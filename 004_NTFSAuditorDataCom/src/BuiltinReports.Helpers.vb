@@ -98,7 +98,7 @@ Partial Public Class BuiltinReports
     ''' "\\?\C:\x") in its ordinary form ("\\srv\share\x", "C:\x"). The callers shorten it for
     ''' Access afterwards when blnTrimPath is set.
     ''' </summary>
-    Private Sub GetLocationPath(ByVal strPath As String, ByRef strLocationPath As String, ByVal blnTrimPath As Boolean)
+    Private Sub GetLocationPath(ByVal strPath As String, ByRef strLocationPath As String, Optional ByVal blnTrimPath As Boolean = False)
         strLocationPath = IIf(strPath Is Nothing, String.Empty, strPath)
         If strLocationPath.StartsWith("\\?\UNC\", StringComparison.OrdinalIgnoreCase) Then
             strLocationPath = "\\" & strLocationPath.Substring(8)
@@ -1405,6 +1405,238 @@ Partial Public Class BuiltinReports
                                                    Next
                                                End Sub)
                         End Sub)
+    End Function
+
+    ''' <summary>The effective rows of a folder's accounts from its sorted rule lists (GetUsersEffectivePermissionFromDictionary).</summary>
+    Private Sub ProcessUserAndGroupsFromAceListUsingDictionary(ByRef lstUserExplicit As Dictionary(Of String, String), ByRef lstUserPermissions As Dictionary(Of String, String), ByRef lstGroupExplicit As Dictionary(Of String, String), ByRef lstGroupPermissions As Dictionary(Of String, String), ByRef lstWellknownAccountExplicit As Dictionary(Of String, String), ByRef lstWellknownAccountPermissions As Dictionary(Of String, String), ByRef totalNoOfUsers As String, ByRef totalNoOfGroups As String, ByVal strPath As String, ByVal strDefaultDomainName As String, ByVal strInheritedFrom As String, ByVal lstWellknownAccount As Object, ByVal strDomainName As String)
+        GetUsersEffectivePermissionFromDictionary(lstUserExplicit, lstUserPermissions, lstGroupExplicit, lstGroupPermissions, lstWellknownAccountExplicit, lstWellknownAccountPermissions, totalNoOfUsers, totalNoOfGroups, strPath, AssignedServerName, strInheritedFrom, IIf(String.IsNullOrEmpty(strDomainName), strDefaultDomainName, strDomainName))
+    End Sub
+
+    ''' <summary>One user's effective row (with the groups it got rights through), counted in totalNoOfUsers.</summary>
+    Private Sub WriteUserEffectivePermission(ByVal dicUserPermissions As Dictionary(Of String, String), ByVal strUserSid As String, ByVal strDomainName As String, ByVal strServerName As String, ByRef totalNoOfUsers As String, ByRef totalNoOfGroups As String, ByVal strPath As String, ByVal strInheritedText As String, ByVal strInheritedFrom As String)
+        EnumerateAllAppliesToUserPermission(dicUserPermissions, strDomainName, TYPE_FOLDER, strUserSid, strDomainName, strServerName, strPath, strInheritedText, Nothing, String.Empty)
+        totalNoOfUsers = CStr(Val(totalNoOfUsers) + 1)
+    End Sub
+
+    ''' <summary>The effective rows of the groups or well-known accounts on the folder, counted in totalNoOfGroups.</summary>
+    Private Sub WriteAccountPermissions(ByVal dicPermissions As Dictionary(Of String, String), ByVal dicAccounts As Dictionary(Of String, String), ByRef totalNoOfUsers As String, ByRef totalNoOfGroups As String, ByVal strPath As String, ByVal strInheritedFrom As String, ByVal strServerName As String, ByVal strDomainName As String)
+        For Each strSid As String In dicAccounts.Keys
+            EnumerateAllAppliesToUserPermission(dicPermissions, strDomainName, TYPE_FOLDER, strSid, strDomainName, strServerName, strPath, "Explicitly assigned", Nothing, String.Empty)
+            totalNoOfGroups = CStr(Val(totalNoOfGroups) + 1)
+        Next
+    End Sub
+
+    ''' <summary>The names of the groups (and aliases) the item's access rules name, joined with ";".</summary>
+    Private Sub GetUsersAndGroups_UsingDictionaryFromAuthRules(ByVal objSecurity As System.Security.AccessControl.FileSystemSecurity, ByVal strServerName As String, ByRef strGroupNames As String)
+        Dim lstGroups As New List(Of String)
+        For Each objRule As System.Security.AccessControl.FileSystemAccessRule In objSecurity.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
+            Dim strName As String = String.Empty
+            Dim strType As String = String.Empty
+            TranslateAccountSid(CType(objRule.IdentityReference, System.Security.Principal.SecurityIdentifier), strServerName, strName, strType)
+            If (strType = "Group" OrElse strType = "Alias") AndAlso Not lstGroups.Contains(strName) Then lstGroups.Add(strName)
+        Next
+        strGroupNames = String.Join(";", lstGroups)
+    End Sub
+
+    ''' <summary>One user's effective row of a file or folder (asset) with the groups it got rights through.</summary>
+    Private Sub GetAcevaluesFom_PlaceHolder_FileFolder(ByVal strServerName As String, ByVal dicUserPermissions As Dictionary(Of String, String), ByVal strUserSid As String, ByVal strDomainName As String, ByVal strAssetID As String, ByVal strAssetType As String, ByVal strAssetName As String, ByVal strInheritedText As String, ByVal strGroupNames As String)
+        EnumerateAllAppliesToUserPermission(dicUserPermissions, strDomainName, strAssetType, strUserSid, strDomainName, strServerName, strAssetName, strInheritedText, Nothing, String.Empty)
+    End Sub
+
+    ''' <summary>The effective rows of the groups or well-known accounts on a file or folder (asset).</summary>
+    Private Sub GetEffectivePermissionForGroupMember(ByVal strServerName As String, ByVal dicPermissions As Dictionary(Of String, String), ByVal dicAccounts As Dictionary(Of String, String), ByVal strAssetID As String, ByVal strAssetType As String, ByVal strAssetName As String)
+        For Each strSid As String In dicAccounts.Keys
+            EnumerateAllAppliesToUserPermission(dicPermissions, String.Empty, strAssetType, strSid, String.Empty, strServerName, strAssetName, "Explicitly assigned", Nothing, String.Empty)
+        Next
+    End Sub
+
+    ''' <summary>Report225's effective rows of a file or folder: GetUsersEffectivePermissionFromDictionary_FileFolder on its sorted rule maps.</summary>
+    Private Sub GetEffectivePermissionSingleReportType225(ByRef dicUsers As Dictionary(Of String, String), ByRef dicUserPermissions As Dictionary(Of String, String), ByRef dicAliases As Dictionary(Of String, String), ByRef dicAliasPermissions As Dictionary(Of String, String), ByRef dicWellKnownSids As Dictionary(Of String, String), ByRef dicWellKnownPermissions As Dictionary(Of String, String), ByRef strAssetID As String, ByRef strAssetType As String, ByVal strAssetName As String, ByVal strDomainName As String, ByVal dicEffectivePermission As Dictionary(Of String, String), ByVal strGroupNames As String, ByVal strServerName As String)
+        GetUsersEffectivePermissionFromDictionary_FileFolder(strServerName, dicUsers, dicUserPermissions, dicAliases, dicAliasPermissions, dicWellKnownSids, dicWellKnownPermissions, strAssetID, strAssetType, strAssetName, strDomainName, strGroupNames)
+    End Sub
+
+    ''' <summary>The folder's own access rules as entries of the folder-listed permission report.</summary>
+    Private Sub SqlUpdateFolderListedPermissions(ByVal strFolderName As String, ByVal strFolderPathName As String, ByVal strDirectoryPath As String, ByVal strSharePath As String, ByVal strNestedUsers As String)
+        Dim strServerName As String = GetServerNameFromUNCPath(strSharePath)
+        Dim strApplyTo As String = String.Empty
+        For Each objRule As System.Security.AccessControl.FileSystemAccessRule In System.IO.Directory.GetAccessControl(strDirectoryPath).GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
+            Dim strAccount As String = objRule.IdentityReference.Value
+            Dim strAccountType As String = String.Empty
+            TranslateAccountSid(CType(objRule.IdentityReference, System.Security.Principal.SecurityIdentifier), strServerName, strAccount, strAccountType)
+            GetObjectNameToWhichACLApplies(objRule, strApplyTo)
+            InsertAuditEntry(strAccount, strFolderName, strFolderPathName, strDirectoryPath, strServerName, InterpretAccessMask(objRule.FileSystemRights), objRule.AccessControlType.ToString(), strApplyTo, IIf(objRule.IsInherited, YES, NO), TYPE_FOLDER)
+        Next
+    End Sub
+
+    ''' <summary>The domain part of "DOMAIN\name" ("" for a bare name).</summary>
+    Private Sub RetriveAccountDomainNameFromAccountName(ByVal strAccountName As String, ByRef strDomainName As String)
+        Dim arrParts As String() = strAccountName.Replace("/", "\").Split("\"c)
+        strDomainName = IIf(arrParts.Length > 1, arrParts(0), String.Empty)
+    End Sub
+
+    ''' <summary>A folder's access rules as text, one "account: access rights" line each.</summary>
+    Private Sub GetFolderACLAndGetFolderPermissions(ByVal objSecurity As System.Security.AccessControl.FileSystemSecurity, ByVal strServerName As String, ByRef strAclText As String)
+        Dim sbText As New System.Text.StringBuilder
+        For Each objRule As System.Security.AccessControl.FileSystemAccessRule In objSecurity.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
+            Dim strAccount As String = objRule.IdentityReference.Value
+            Dim strAccountType As String = String.Empty
+            TranslateAccountSid(CType(objRule.IdentityReference, System.Security.Principal.SecurityIdentifier), strServerName, strAccount, strAccountType)
+            sbText.Append(strAccount).Append(": ").Append(objRule.AccessControlType.ToString()).Append(" ").Append(InterpretAccessMask(objRule.FileSystemRights)).Append(vbCrLf)
+        Next
+        strAclText = sbText.ToString()
+    End Sub
+
+    ''' <summary>
+    ''' The nested-group vulnerability rows of a folder: each user on its rules that also gets
+    ''' rights through a group (or Everyone/Authenticated Users) on them, with the effective
+    ''' rights that result and the groups they came through.
+    ''' </summary>
+    Private Sub oe(ByVal dictUsers As Dictionary(Of String, String), ByVal dictUserPermissions As Dictionary(Of String, String), ByVal dictGroups As Dictionary(Of String, String), ByVal dictGroupPermissions As Dictionary(Of String, String), ByVal dictBuiltins As Dictionary(Of String, String), ByVal dictUserPermissionsNI As Dictionary(Of String, String), ByVal strShareName As String, ByVal strServer As String, ByVal strFolderPath As String, ByVal strServerName As String, ByVal strPath As String, ByVal dictExpandingGroups As Dictionary(Of String, String), ByVal strDomainName As String)
+        For Each strUserSid As String In dictUsers.Keys
+            Dim lstVia As New List(Of String)
+            For Each strGroupSid As String In dictGroups.Keys.Concat(dictBuiltins.Keys)
+                Dim strGroupName As String = strGroupSid
+                If strGroupSid = "S-1-1-0" OrElse (strGroupSid = "S-1-5-11" AndAlso Not IsGuestAccount(strUserSid)) OrElse IsUserMemberOfGroup(strUserSid, strGroupSid, Nothing, strGroupName) Then
+                    MergeGroupPermissionToUser(strGroupSid, strUserSid, dictGroupPermissions, dictUserPermissions)
+                    lstVia.Add(INHERITEDFRO & " " & strGroupName)
+                End If
+            Next
+            If lstVia.Count = 0 Then Continue For
+            Dim strAllow As String = Nothing, strDeny As String = Nothing, strAllowNI As String = Nothing, strDenyNI As String = Nothing
+            Dim strFirstPass As String = String.Empty, strEffective As String = String.Empty
+            dictUserPermissions.TryGetValue(strUserSid & ALLOW, strAllow)
+            dictUserPermissions.TryGetValue(strUserSid & DENY, strDeny)
+            dictUserPermissions.TryGetValue(strUserSid & ALLOW & "NI", strAllowNI)
+            dictUserPermissions.TryGetValue(strUserSid & DENY & "NI", strDenyNI)
+            ComputeEffectivePermissions(strAllow, strDeny, strFirstPass)
+            ComputeEffectivePermissions(strAllowNI & strFirstPass, strDenyNI, strEffective)
+            Dim strAccount As String = strUserSid
+            Dim strAccountType As String = String.Empty
+            Try
+                TranslateAccountSid(New System.Security.Principal.SecurityIdentifier(strUserSid), strServerName, strAccount, strAccountType)
+            Catch ex As Exception
+                WriteToLog(Err.Number, ex.Message, "Built-in Reports", "oe")
+            End Try
+            StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, strServerName, strShareName, strFolderPath, strPath, strAccount, Replace(strEffective, PERM_SEPERATOR, " " & vbCrLf), String.Empty, String.Empty, strAccountType, ALLOW_ONLY, String.Join(vbCrLf, lstVia), String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, False, String.Empty)
+        Next
+    End Sub
+
+    ''' <summary>[Of]'s SQL Server write (StoreEffectivePermissionForUserSQL on its own connection).</summary>
+    Private Function oh(ByVal tableName As String, ByVal hostName As String, ByVal shareName As String, ByVal folderName As String, ByVal folderPath As String, ByVal accountName As String, ByVal permissions As String, ByVal extraValue1 As String, ByVal extraValue2 As String, ByVal accountType As String, ByVal permissionType As String, ByVal members As String, ByVal memberType As String, ByVal subGroupMembers As String, ByVal trimPath As Boolean, ByVal objectType As String) As Boolean
+        Return StoreEffectivePermissionForUserSQL(tableName, hostName, shareName, folderName, folderPath, accountName, permissions, extraValue1, extraValue2, accountType, permissionType, members, memberType, subGroupMembers, trimPath)
+    End Function
+
+    ''' <summary>The name of the account with SID string strSid, looked up on the server of the item strItemPath.</summary>
+    Private Sub GetAccountNameFromSid(ByVal strItemPath As String, ByVal strSid As String, ByRef strAccountName As String)
+        GetGroupNameFromSID(strSid, GetServerNameFromUNCPath(strItemPath), strAccountName)
+    End Sub
+
+    ''' <summary>The SID of a directory group entry (False when it has none).</summary>
+    Private Function GetCustomPrimaryGroup(ByVal objGroup As DirectoryServices.DirectoryEntry, ByRef objSid As Object) As Boolean
+        Try
+            objSid = New System.Security.Principal.SecurityIdentifier(DirectCast(objGroup.Properties("objectSid").Value, Byte()), 0)
+            Return True
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "GetCustomPrimaryGroup")
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>The relative ID (last part) of a SID string: "S-1-5-21-1-2-3-513" gives 513.</summary>
+    Private Function GetRIDFromSID(ByVal strSid As String, ByRef intRid As Integer) As Boolean
+        Dim arrParts As String() = strSid.Split("-"c)
+        Return Integer.TryParse(arrParts(arrParts.Length - 1), intRid)
+    End Function
+
+    ''' <summary>
+    ''' The accounts named in strFilter (";"-separated) with the members found under each, for the
+    ''' deny-access summary; no filter gives an empty map (every deny rule is reported).
+    ''' </summary>
+    Private Function GetChildRelations(ByVal strFilter As String) As Dictionary(Of String, List(Of String))
+        Dim dictRelations As New Dictionary(Of String, List(Of String))(StringComparer.InvariantCultureIgnoreCase)
+        If String.IsNullOrEmpty(strFilter) Then Return dictRelations
+        For Each strAccount As String In strFilter.Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)
+            Dim strMembers As String = String.Empty
+            Dim strDomain As String = String.Empty
+            RetriveAccountDomainNameFromAccountName(strAccount, strDomain)
+            GetMemebersOfGroup(strAccount, AssignedServerName, strDomain, AssignedDomainController, String.Empty, String.Empty, String.Empty, strMembers)
+            If Not dictRelations.ContainsKey(strAccount) Then dictRelations.Add(strAccount, New List(Of String)(strMembers.Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)))
+        Next
+        Return dictRelations
+    End Function
+
+    ''' <summary>
+    ''' The account the deny-access report reaches the domain controller (strDomainController) with.
+    ''' BuiltinReports.21.vb declares it too; it is not in the build yet, and when it comes in this goes.
+    ''' </summary>
+    Private strUserName As String
+
+    ''' <summary>Whether the account strUserSid belongs to the group strGroupSid; strGroupName gets the group's name.</summary>
+    Private Function GetResourceNameFromSid(ByVal strUserSid As String, ByVal strGroupSid As String, ByRef strGroupName As String) As Boolean
+        Return IsUserMemberOfGroup(strUserSid, strGroupSid, Nothing, strGroupName)
+    End Function
+
+    ''' <summary>The names of the accounts whose rules the folder inherits, joined with ", ".</summary>
+    Private Sub GetInheritedNames(ByVal strFolderPath As String, ByRef strInheritedNames As String)
+        Dim lstNames As New List(Of String)
+        For Each objRule As System.Security.AccessControl.FileSystemAccessRule In System.IO.Directory.GetAccessControl(strFolderPath).GetAccessRules(False, True, GetType(System.Security.Principal.NTAccount))
+            If Not lstNames.Contains(objRule.IdentityReference.Value) Then lstNames.Add(objRule.IdentityReference.Value)
+        Next
+        strInheritedNames = String.Join(", ", lstNames)
+    End Sub
+
+    ''' <summary>
+    ''' The Everyone vulnerability row of one account of the folder strObjectName: its effective
+    ''' rights from dicPermissions (two passes as elsewhere) with where they came from.
+    ''' </summary>
+    Private Sub getAclEFFPermForVulnerability(ByVal dicPermissions As Dictionary(Of String, String), ByVal strObjectName As String, ByVal strAccountSid As String, ByVal strAccountName As String, ByVal strInheritedFrom As String, ByVal strApplyTo As String, ByVal strSources As String, ByVal dicSelectedAcl As Dictionary(Of String, String), ByVal strMainFolder As String)
+        Dim strAllow As String = Nothing, strDeny As String = Nothing, strAllowNI As String = Nothing, strDenyNI As String = Nothing
+        Dim strFirstPass As String = String.Empty, strEffective As String = String.Empty
+        dicPermissions.TryGetValue(strAccountSid & ALLOW, strAllow)
+        dicPermissions.TryGetValue(strAccountSid & DENY, strDeny)
+        dicPermissions.TryGetValue(strAccountSid & ALLOW & "NI", strAllowNI)
+        dicPermissions.TryGetValue(strAccountSid & DENY & "NI", strDenyNI)
+        ComputeEffectivePermissions(strAllow, strDeny, strFirstPass)
+        ComputeEffectivePermissions(strAllowNI & strFirstPass, strDenyNI, strEffective)
+        If String.IsNullOrEmpty(strEffective) Then Exit Sub
+        StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, System.IO.Path.GetFileName(GetShareFolderNameFromUNCPath(strShareUNCPath)), strMainFolder, strObjectName, strAccountName, Replace(strEffective, PERM_SEPERATOR, " " & vbCrLf), strInheritedFrom, strApplyTo, String.Empty, ALLOW_ONLY, strSources, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, False, String.Empty)
+    End Sub
+
+    ''' <summary>The Everyone vulnerability rows of the accounts in dicAccounts (inherited or denied ones).</summary>
+    Private Sub GetSpecificUsersNTFSEffectivePermissionForVulnerabilities(ByVal dicPermissions As Dictionary(Of String, String), ByVal dicAccounts As Dictionary(Of String, String), ByVal strAccountName As String, ByVal strInheritedFrom As String, ByVal strApplyTo As String, ByVal dicSelectedAcl As Dictionary(Of String, String), ByVal strMainFolder As String)
+        For Each strSid As String In dicAccounts.Keys
+            Dim strName As String = String.Empty
+            GetGroupNameFromSID(strSid, AssignedServerName, strName)
+            getAclEFFPermForVulnerability(dicPermissions, strMainFolder, strSid, strName, strInheritedFrom, strApplyTo, "Explicitly assigned", dicSelectedAcl, strMainFolder)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Accounts whose rights a deny/destructive-access report lists as exceptions, by account, for
+    ''' the report strReportId; this version keeps no such exception list, so there are none.
+    ''' </summary>
+    Private Function GetExceptionalPermissions4DenyAccess(ByVal strReportId As String) As Dictionary(Of String, List(Of String))
+        Return New Dictionary(Of String, List(Of String))
+    End Function
+
+    ''' <summary>The name of the account with SID string strSid as the assigned domain controller resolves it.</summary>
+    Private Sub ResolveADAccountName(ByVal strSid As String, ByRef strAccountName As String)
+        GetGroupNameFromSID(strSid, AssignedDomainController, strAccountName)
+    End Sub
+
+    ''' <summary>The basic permission text of a rule's rights; strSpecialRights gets the right names when they are special.</summary>
+    Private Function GetFileFolderAccessRights(ByVal enRights As System.Security.AccessControl.FileSystemRights, ByVal blnIsFolder As Boolean, ByRef strSpecialRights As String) As String
+        Dim blnSpecial As Boolean
+        Return InterpretAccessMaskBasicRights(enRights, blnSpecial, strSpecialRights)
+    End Function
+
+    ''' <summary>Whether strPath is one of the sub-folders the report's folder filter excludes.</summary>
+    Private Function ValidateIsItemSkipped(ByVal strPath As String) As Boolean
+        If mDtSFSExcludeSubFolderPath Is Nothing Then Return False
+        For Each lstPaths As List(Of String) In mDtSFSExcludeSubFolderPath.Values
+            If lstPaths.Exists(Function(x) String.Equals(x.TrimEnd("\"c), strPath.TrimEnd("\"c), StringComparison.OrdinalIgnoreCase)) Then Return True
+        Next
+        Return False
     End Function
 
 End Class

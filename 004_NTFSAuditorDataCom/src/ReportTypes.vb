@@ -228,6 +228,33 @@ Namespace ADDeclarations
     End Enum
 End Namespace
 
+''' <summary>An account to reach a domain with, as the domain-controller lookups hand it back.</summary>
+Namespace Global.NTFSAuditorCommon.Impersonation
+    Public Class Credential
+        Public Property UserName As String
+        Public Property Password As String
+    End Class
+End Namespace
+
+''' <summary>Which kind of domain controller a lookup found.</summary>
+Namespace DomainHelper
+    Public Class DomainInfo
+        Public Enum DomainControllerKind As Integer
+            Writable = 0
+            [ReadOnly] = 1
+            GlobalCatalog = 2
+        End Enum
+    End Class
+End Namespace
+
+''' <summary>The kinds of automated alert a vulnerability report can raise.</summary>
+Namespace AutomatedAlerts
+    Public Enum AlertType As Integer
+        None = 0
+        Email = 1
+    End Enum
+End Namespace
+
 Friend Class ReportSyncObject
 End Class
 

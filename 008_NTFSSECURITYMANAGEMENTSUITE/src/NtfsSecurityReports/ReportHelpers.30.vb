@@ -272,7 +272,7 @@ Partial Module ReportHelpers
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 intEmailResult = objmailer.ShowEmailDialogForMDB(strQuery, strDBFullPath, False, Nothing, "", Nothing, Nothing, Nothing, False, Nothing, "", "", Nothing, strEmailSettingsText)
             Else
-                intEmailResult = objmailer.ShowEmailDialog(strQuery, CType(ADConnectionManager.CurrentAuthMode, Pelvera.ReportServices.mGlob.AuthenticationMode), strDBFullPath, ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword, False, Nothing, "", Nothing, Nothing, Nothing, False, Nothing, "", "", strEmailSettingsText)
+                intEmailResult = objmailer.ShowEmailDialog(strQuery, CType(ADConnectionManager.CurrentAuthMode, mGlob.AuthenticationMode), strDBFullPath, ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword, False, Nothing, "", Nothing, Nothing, Nothing, False, Nothing, "", "", strEmailSettingsText)
             End If
             ' Mail settings are saved only when the dialog result is 0 or 2 and the mailer has a
             ' from address.
@@ -407,7 +407,7 @@ Partial Module ReportHelpers
             ' The list is cleared first, so a failure part way through leaves it empty or partly
             ' filled.
             computerlist.Clear()
-            If GetDomainListForScanProfile(profilename, domainList, NetbiosList) Then
+            If ComputerBrowser.AppHelpers.GetDomainListForScanProfile(profilename, domainList, NetbiosList, CurrentPath(), CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")) Then
                 If domainList IsNot Nothing Then
                     Dim strdomain As Object
 
@@ -415,7 +415,7 @@ Partial Module ReportHelpers
 
                         Dim objlist As New Object
                         Dim objnetbioslist As New Object
-                        GetComputerListForScanProfile(profilename, strdomain, objlist, objnetbioslist)
+                        ComputerBrowser.AppHelpers.GetComputerListForScanProfile(profilename, strdomain, objlist, objnetbioslist, CurrentPath(), CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"))
                         Dim strComputerName As String
 
                         For Each strComputerName In objlist

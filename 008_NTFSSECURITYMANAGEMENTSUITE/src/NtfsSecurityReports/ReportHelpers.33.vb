@@ -249,58 +249,58 @@ Partial Module ReportHelpers
             If CBool(IIf(strShowActionPane = "Y", True, False)) Then
                 ' Any mode other than 0 is treated as Specific, not just 1.
                 If intEnumMode = 0 Then
-                    ADConnectionManager.EnumerationMode = EnumMode.Licensed
+                    ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
                 Else
-                    ADConnectionManager.EnumerationMode = EnumMode.Specific
+                    ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration
                     ADConnectionManager.IsADDomainControllers = blnIsADDC
                     ADConnectionManager.IsADServers = blnIsADSrvs
                     ADConnectionManager.IsADWorkstations = blnIsADWstns
                 End If
 
-                If ADConnectionManager.EnumerationMode = EnumMode.Licensed Then
+                If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                     ' The form may not have been created yet, so every control access is guarded.
-                    If frmConfigurationSettings IsNot Nothing Then
-                        frmConfigurationSettings.rbLicensed.Checked = True
+                    If NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings IsNot Nothing Then
+                        NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.EnableOptionRadio.Checked = True
                     End If
 
-                ElseIf ADConnectionManager.EnumerationMode = EnumMode.Specific Then
-                    If frmConfigurationSettings IsNot Nothing Then
-                        frmConfigurationSettings.rbSpecific.Checked = True
+                ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
+                    If NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings IsNot Nothing Then
+                        NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.DisableOptionRadio.Checked = True
                     End If
-                    If frmConfigurationSettings IsNot Nothing Then
-                        frmConfigurationSettings.chkADDC.Checked = blnIsADDC
+                    If NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings IsNot Nothing Then
+                        NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.DomainControllersCheckBox.Checked = blnIsADDC
                     End If
-                    If frmConfigurationSettings IsNot Nothing Then
-                        frmConfigurationSettings.chkADSrvs.Checked = blnIsADSrvs
+                    If NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings IsNot Nothing Then
+                        NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.ServersCheckBox.Checked = blnIsADSrvs
                     End If
-                    If frmConfigurationSettings IsNot Nothing Then
-                        frmConfigurationSettings.chkADWstns.Checked = blnIsADWstns
+                    If NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings IsNot Nothing Then
+                        NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.WorkstationsCheckBox.Checked = blnIsADWstns
                     End If
                 End If
 
             Else
                 If intEnumMode = 0 Then
-                    ADConnectionManager.EnumerationMode = EnumMode.Licensed
+                    ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
                 Else
-                    ADConnectionManager.EnumerationMode = EnumMode.Specific
+                    ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration
                 End If
 
-                If ADConnectionManager.EnumerationMode = EnumMode.Licensed Then
-                    If frmConfigurationSettings IsNot Nothing Then
-                        frmConfigurationSettings.rbLicensed.Checked = True
+                If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
+                    If NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings IsNot Nothing Then
+                        NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.EnableOptionRadio.Checked = True
                     End If
-                ElseIf ADConnectionManager.EnumerationMode = EnumMode.Specific Then
-                    If frmConfigurationSettings IsNot Nothing Then
-                        frmConfigurationSettings.rbSpecific.Checked = True
+                ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
+                    If NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings IsNot Nothing Then
+                        NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.DisableOptionRadio.Checked = True
                     End If
-                    If frmConfigurationSettings IsNot Nothing Then
-                        frmConfigurationSettings.chkADDC.Checked = blnIsADDC
+                    If NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings IsNot Nothing Then
+                        NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.DomainControllersCheckBox.Checked = blnIsADDC
                     End If
-                    If frmConfigurationSettings IsNot Nothing Then
-                        frmConfigurationSettings.chkADSrvs.Checked = blnIsADSrvs
+                    If NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings IsNot Nothing Then
+                        NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.ServersCheckBox.Checked = blnIsADSrvs
                     End If
-                    If frmConfigurationSettings IsNot Nothing Then
-                        frmConfigurationSettings.chkADWstns.Checked = blnIsADWstns
+                    If NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings IsNot Nothing Then
+                        NTFSSECURITYMANAGEMENTSUITE.frmConfigurationSettings.WorkstationsCheckBox.Checked = blnIsADWstns
                     End If
 
                 End If

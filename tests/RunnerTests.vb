@@ -1,0 +1,88 @@
+Imports System.IO
+Imports NTFSSecurityManagementSuiteCommon
+Imports Xunit
+
+' 005 and 002_a: the scheduled runners, started as the Task Scheduler starts them (the task name
+' as the command line). A started program takes its data folder from the configuration file in
+' the common application data folder (where the installer's ProgramData points); each test names
+' its own folder there and puts back what was there before.
+Partial Public Class RunnerTests
+    Implements IDisposable
+
+    Private ReadOnly mConfigFile As String = Path.Combine(mGlob.RetrieveDataFromInstallState("ProgramData"), mGlob.CONFIG_FILE)
+    Private ReadOnly mConfigBefore As Byte()
+
+    Public Sub New()
+        If File.Exists(mConfigFile) Then mConfigBefore = File.ReadAllBytes(mConfigFile)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If mConfigBefore Is Nothing Then File.Delete(mConfigFile) Else File.WriteAllBytes(mConfigFile, mConfigBefore)
+    End Sub
+
+    Private Function NewDataFolder(ByRef strHome As String) As String
+        strHome = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "runner-" & Guid.NewGuid().ToString("N"))).FullName
+        Dim strData As String = Path.Combine(strHome, "Pelvera NTFS Security Management Suite")
+        Directory.CreateDirectory(Path.Combine(strData, "Settings"))
+        mGlob.CommonAppDataPath = Path.GetDirectoryName(mConfigFile)
+        ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = strData
+        ProductConfiguration.ConfigurationManager.Serialize()
+        mGlob.CheckandCreateDatabaseSettings(Path.Combine(strData, "Settings", "SQLServerDetails.xml"), "MDB", True)
+        Return strData
+    End Function
+
+    Private Shared Sub RunScheduler(ByVal strExe As String, ByVal strTaskName As String, ByVal strHome As String)
+        Dim objProcess As New Process()
+        objProcess.StartInfo.FileName = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, strExe)
+        objProcess.StartInfo.Arguments = strTaskName
+        objProcess.StartInfo.UseShellExecute = False
+        objProcess.StartInfo.EnvironmentVariables("HOME") = strHome
+        objProcess.StartInfo.EnvironmentVariables("MONO_IOMAP") = "all"
+        objProcess.Start()
+        Assert.True(objProcess.WaitForExit(180000), strExe & " did not finish")
+    End Sub
+
+    Private Shared Sub Execute(ByVal strDatabase As String, ByVal ParamArray strStatements() As String)
+        Dim objConnection As Object = CreateObject("ADODB.Connection")
+        objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strDatabase)
+        For Each strStatement As String In strStatements
+            objConnection.Execute(strStatement)
+        Next
+        objConnection.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ReportScheduler_RunsASavedTaskAndWritesItsExport()
+        Dim strHome As String = Nothing
+        Dim strData As String = NewDataFolder(strHome)
+        Dim strExport As String = Path.Combine(strHome, "Export")
+        mGlob.CheckandCreateTaskSettings(Path.Combine(strData, "Schedules.XML"), "Servers", "MDB", True)
+        Dim objSchedule As New NTFSAuditorManager.DataHandler
+        objSchedule.GStr_Path = strData & Path.DirectorySeparatorChar
+        objSchedule.CheckDb("Schedule")
+        Execute(objSchedule.DbName("Schedule"),
+                "Insert into [tblScheduleMain] ([TaskName], [TaskType]) values ('Servers', 'Built-in')",
+                "Insert into [tblScheduledReports] ([TaskName], [Report Name], [Export], [Export Path], [Export Format], [Print], [Printer], [Email], [Email Format], [To Address], [From Address], [Mail Subject], [Mail Body], [SMTP Server], [Is Zip]) values ('Servers', 'Report3', 'Y', '" & strExport & "', 'CSV', 'N', '', 'N', '', '', '', '', '', '', 'N')",
+                "Insert into [tblSchedules] ([TaskName], [Src Name], [STab]) values ('Servers', '\\SRV1', 'Report3')")
+
+        RunScheduler("NTFSAuditorSchedule.exe", "Servers", strHome)
+
+        Dim strRuns() As String = Directory.GetDirectories(Path.Combine(strExport, "Servers"))
+        Assert.Single(strRuns)
+        Assert.True(File.Exists(Path.Combine(strRuns(0), "List of Windows Servers.csv")))
+        Assert.Contains("Task Name: Servers", File.ReadAllText(Path.Combine(strRuns(0), "TaskInfo(List of Windows Servers).txt")))
+    End Sub
+
+    <Fact>
+    Public Sub ReportScheduler_EndsWithoutExportForATaskMissingFromSchedulesXml()
+        Dim strHome As String = Nothing
+        Dim strData As String = NewDataFolder(strHome)
+        mGlob.CheckandCreateTaskSettings(Path.Combine(strData, "Schedules.XML"), "Servers", "MDB", True)
+
+        RunScheduler("NTFSAuditorSchedule.exe", "Shares", strHome)
+
+        Assert.False(Directory.Exists(Path.Combine(strHome, "Export")))
+        Assert.False(File.Exists(Path.Combine(strData, "PelveraNTFSSecurityManagementSuiteErrorLog.Log")) AndAlso File.ReadAllText(Path.Combine(strData, "PelveraNTFSSecurityManagementSuiteErrorLog.Log")).Contains("Schedule Start"))
+    End Sub
+
+End Class
