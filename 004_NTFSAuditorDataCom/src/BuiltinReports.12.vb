@@ -27,7 +27,7 @@ Partial Public Class BuiltinReports
         Dim blnIsFinished As Boolean = False
         Dim vInputTable As Object = Nothing
         Dim objInfo As Object = Nothing
-        Dim EnumerateFolderStatus As ConMGR.ConnectionStatus
+        Dim EnumerateFolderStatus As mVariables.ConMGRConnectionStatusEnum
         Dim blnIsGetConnectionObject As Boolean = False
         Dim vCoreObject As Object
         Dim blnIsEncryptReport As Boolean
@@ -71,7 +71,7 @@ Partial Public Class BuiltinReports
                 End If
             End If
 
-            EnumerateFolderStatus = ConMGR.ConnectionStatus.ConMGRConnectionStatusNotConnected
+            EnumerateFolderStatus = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected
             blnIsGetConnectionObject = True
 
             If IsInteractive = "Y" Then
@@ -87,21 +87,21 @@ Partial Public Class BuiltinReports
 
                     Dim objConnectInfo As Object = Nothing
                     If _ObjCMConnectionManager.GetConnectionObject(AssignedDomainName, objConnectInfo) Then
-                        mstrUserName = objConnectInfo.GetInfo(ConMGR.ConMGRProperty.ConMGRPropertyUserName)
-                        mstrPassword = objConnectInfo.GetInfo(ConMGR.ConMGRProperty.ConMGRPropertyPassword)
+                        mstrUserName = objConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                        mstrPassword = objConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                         objConnectInfo = Nothing
                     End If
 
                     ' A cancelled login skips the connection attempt, and mblnIsConnected keeps
                     ' its current value.
-                    If Not vCoreObject = ConMGR.ConMGRProperty.ConMGRPropertyLoginCanceled Then
-                        mblnIsConnected = mdlConnection.ConnectToComputer(_ObjCMConnectionManager, AssignedDomainName, AssignedDomainController, "root\cimv2", mstrUserName, mstrPassword, vInputTable, blnIsGetConnectionObject, MainWindowHandle, EnumerateFolderStatus, blnIsEncryptReport, vUserName, IsLocalMachine)
+                    If Not vCoreObject = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled Then
+                        mblnIsConnected = HfayH.HYMIw.ConnectToComputer(_ObjCMConnectionManager, AssignedDomainName, AssignedDomainController, "root\cimv2", mstrUserName, mstrPassword, vInputTable, blnIsGetConnectionObject, MainWindowHandle, EnumerateFolderStatus, blnIsEncryptReport, vUserName, IsLocalMachine)
                         ' When blnIsEncryptReport comes back True, the credentials are read again
                         ' from the connection manager, so later steps use what the manager holds.
                         If blnIsEncryptReport = True Then
                             If _ObjCMConnectionManager.GetConnectionObject(AssignedDomainName, objInfo) Then
-                                mstrUserName = objInfo.GetInfo(ConMGR.ConMGRProperty.ConMGRPropertyUserName)
-                                mstrPassword = objInfo.GetInfo(ConMGR.ConMGRProperty.ConMGRPropertyPassword)
+                                mstrUserName = objInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                                mstrPassword = objInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                                 objInfo = Nothing
                             End If
 
@@ -507,7 +507,7 @@ Partial Public Class BuiltinReports
         Try
 
             ownerSid = mfDirectorySecurity.GetOwner(GetType(SecurityIdentifier))
-            iGetObjectName(ownerSid, strPath, strAccountName, strpropertyName, "")
+            TranslateAccountSid(ownerSid, strPath, strAccountName, strpropertyName, "")
 
             ' If resolving the name throws, the error is logged and strAccountName is not set to
             ' UNKNOWN_ACCOUNT.
@@ -527,7 +527,7 @@ Partial Public Class BuiltinReports
 
         Try
             ownerSid = mfDirectorySecurity.GetOwner(GetType(SecurityIdentifier))
-            iGetObjectName(ownerSid, strPath, strAccountName, strpropertyName, "")
+            TranslateAccountSid(ownerSid, strPath, strAccountName, strpropertyName, "")
             ' If resolving the name throws, the error is logged and strAccountName is not set to
             ' UNKNOWN_ACCOUNT.
             If String.IsNullOrEmpty(strAccountName) Then
@@ -552,7 +552,7 @@ Partial Public Class BuiltinReports
         strConstr = CurrentPath("NTFSSABR.ark")
         ' The store is filled only when it has no row at all for the domain. If rows exist but
         ' none is a DC, no refresh happens and the lookup below finds nothing.
-        If Not mdlConnection.HasData(strSQL, strConstr) Then
+        If Not HfayH.HYMIw.HasData(strSQL, strConstr) Then
             Dim loADInfo As Object
             loADInfo = CreateObject("NTFSSecSuiteSupport.ARKInfo")
             loADInfo.ErrorLogFileName = CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")

@@ -67,10 +67,10 @@ Partial Public Class BuiltinReports
         Dim strTrimmedPath As String = String.Empty
         Dim strSharePath As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Dim Query As String
-                GetShareFolderPath(strSubFolderPath, strSharePath, bFullPath)
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.MSAccess Then
+                GetLocationPath(strSubFolderPath, strSharePath, bFullPath)
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If bFullPath = True Then
                         ' For Access with full paths, a share path longer than 240 characters is
                         ' shortened by CreateTrimmedPath before it is stored in [SecFolderPath].
@@ -85,7 +85,7 @@ Partial Public Class BuiltinReports
                 Query = "INSERT INTO " & strTableName & "([Host Name],[SecShareName],[SecFolderName],[SecFolderPath],[User/Group Name],[Effective Permissions],[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) VALUES (?,?,?,?,?,?,?,?,?,?,?,?)"
                 ' This overload opens and closes its own connection for every row. It returns
                 ' False when the connection cannot be opened or the insert fails.
-                If mGlob.OpenOLEDBConnection(Conn, CurrentPath(DatabaseName)) Then
+                If HfayH.HYMIw.OpenOLEDBConnection(Conn, CurrentPath(DatabaseName)) Then
                     Try
                         Using MDBcmd As New OleDbCommand()
                             MDBcmd.CommandText = Query
@@ -105,7 +105,7 @@ Partial Public Class BuiltinReports
                         bRetValue = False
                     End Try
                 End If
-                mGlob.CloseOLEDBConnection(Conn)
+                HfayH.HYMIw.CloseOLEDBConnection(Conn)
             Else
                 bRetValue = ServerBasedCircumstances(strTableName, strHostName, ShareFolderName, strSubFolderName, strSubFolderPath, _
                 UserGroupName, strEffectivePermissions, strAccountType, strTypeAssignedFrom, FilteredGroups, strMembers, strMemberType, strNoOfSubGroupMembers, NoOfDirectMembers, bFullPath)
@@ -114,7 +114,7 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFolderSecuirty")
         Finally
-            mGlob.CloseOLEDBConnection(Conn)
+            HfayH.HYMIw.CloseOLEDBConnection(Conn)
             Conn = Nothing
             vRst = Nothing
             strSharePath = Nothing
@@ -134,10 +134,10 @@ Partial Public Class BuiltinReports
         Dim strTrimmedPath As String = String.Empty
         Dim strSharePath As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Dim Query As String
-                GetShareFolderPath(strSubFolderPath, strSharePath, bFullPath)
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.MSAccess Then
+                GetLocationPath(strSubFolderPath, strSharePath, bFullPath)
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If bFullPath = True Then
                         If strSharePath.Length > 240 Then
                             If strSharePath.Length > 240 Then
@@ -190,7 +190,7 @@ Partial Public Class BuiltinReports
         Dim strSharePath As String = String.Empty
         SQLCmd = String.Empty
         Try
-            GetShareFolderPath(FolderPath, strSharePath, bFullPath)
+            GetLocationPath(FolderPath, strSharePath, bFullPath)
             If ConnSql.State = ConnectionState.Open Then
                 ' The database and table names are joined into the SQL text, and only the values
                 ' go in as parameters. The names @p0..@p11 match the names that AddTextParameters
@@ -223,15 +223,15 @@ Partial Public Class BuiltinReports
         Dim strTrimmedPath As String = String.Empty
         Dim strShareFolderPath As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Dim strSqlName As String
-                GetShareFolderPath(FolderPath, strSharePath, bFullPath)
+                GetLocationPath(FolderPath, strSharePath, bFullPath)
                 ' The size check and swap must run before the connection opens, so the row goes
                 ' into the database file that DatabaseName names after the swap.
                 If Not IsValidFileSize(CurrentPath(DatabaseName)) Then
                     DatabaseName = SwapDatabase(DatabaseName)
                 End If
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If bFullPath Then
                         ' For Access with full paths, a share path longer than 240 characters is
                         ' shortened by CreateTrimmedPath. A path of 241 characters is trimmed and
@@ -246,7 +246,7 @@ Partial Public Class BuiltinReports
                 strSqlName = "INSERT INTO " & tableName & "([Host Name],[Share Name],[Sub-Folders],[Folder Path],[Owner],[Share Path],[Full Path]) VALUES (?,?,?,?,?,?,?)"
                 Dim Conn As OleDbConnection = Nothing
                 Try
-                    If mGlob.OpenOLEDBConnection(Conn, CurrentPath(DatabaseName)) Then
+                    If HfayH.HYMIw.OpenOLEDBConnection(Conn, CurrentPath(DatabaseName)) Then
                         Using MDBcmd As New OleDbCommand(strSqlName, Conn)
                             MDBcmd.CommandTimeout = 0
                             ' Seven values fill the seven columns in order. [Share Path] receives
@@ -257,7 +257,7 @@ Partial Public Class BuiltinReports
                         End Using
                     End If
                 Finally
-                    mGlob.CloseOLEDBConnection(Conn)
+                    HfayH.HYMIw.CloseOLEDBConnection(Conn)
                 End Try
             Else
                 ' strExtraInfo1 and strExtraInfo2 are only passed on for SQL Server. The Access

@@ -125,11 +125,11 @@ Partial Public Class BuiltinReports
                 Exit Function
             End If
             ' An empty strGroupPath or UserHolder skips every check, so the result is False.
-            TraverseGroupPathToformatDCgroupPath(GroupPath1, strGroupPath)
+            GetUserADsPath(GroupPath1, strGroupPath)
 
             If Not bolIsDCUnavailable Then
                 If Not String.IsNullOrEmpty(strGroupPath) Then
-                    TraverseUserPathToformatUserpath(userpath, UserHolder)
+                    GetUserADsPath(userpath, UserHolder)
                     If Not String.IsNullOrEmpty(UserHolder) Then
                         GetGroupTokenFrompath(strGroupPath, lngGroupToken)
                         GetUserTokenFormPath(UserHolder, lngUserToken)
@@ -197,7 +197,7 @@ Partial Public Class BuiltinReports
         Try
 
             ' An empty argument falls back to AssignedDomainController.
-            If Not ISEmpty(strDCName) Then
+            If Not mGlob.ISEmpty(strDCName) Then
                 obj = New DirectoryEntry("LDAP://" & strDCName)
             Else
                 obj = New DirectoryEntry("LDAP://" & AssignedDomainController)
@@ -332,11 +332,11 @@ Partial Public Class BuiltinReports
                 End If
             End If
 
-            If Not IsFormattedDCPath(strGroupHolder, AssignedDomainController) Then
+            If Not ContainsText(strGroupHolder, AssignedDomainController) Then
                 strGroupHolder = AssignedDomainController & "/" & strGroupHolder
             End If
 
-            If Not IsFormattedLDAPPath(strGroupHolder, "LDAP://") Then
+            If Not ContainsText(strGroupHolder, "LDAP://") Then
                 strGroupHolder = "LDAP://" & strGroupHolder
             End If
 

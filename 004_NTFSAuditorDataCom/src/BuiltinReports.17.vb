@@ -43,9 +43,9 @@ Partial Public Class BuiltinReports
                             ' userName is filled ByRef, so it is reset before each call. Only
                             ' members that pass the check are added to the source list and have
                             ' their permissions merged.
-                            If IsUserAllowToAccessShare(fileKey, memberKey, userName) Then
+                            If IsUserMemberOfGroup(fileKey, memberKey, userName) Then
                                 alUsersAndGroups.Add(userName)
-                                AddMemberPermissions(memberKey, fileKey, dicMemberNewFile, dicNewFile)
+                                MergeGroupPermissionToUser(memberKey, fileKey, dicMemberNewFile, dicNewFile)
                             End If
                         Next
                         For Each groupKey As String In dicNewFileLocalUsersAndGroups.Keys
@@ -56,12 +56,12 @@ Partial Public Class BuiltinReports
                             If Not IsGuestAccount(fileKey) Then
                                 If groupKey = "S-1-5-11" Then
                                     alUsersAndGroups.Add("Authenticated Users")
-                                    AddMemberPermissions(groupKey, fileKey, dicFileLocalUsersAndGroups, dicNewFile)
+                                    MergeGroupPermissionToUser(groupKey, fileKey, dicFileLocalUsersAndGroups, dicNewFile)
 
                                 End If
                             End If
                             If groupKey = "S-1-1-0" Then
-                                AddMemberPermissions(groupKey, fileKey, dicFileLocalUsersAndGroups, dicNewFile)
+                                MergeGroupPermissionToUser(groupKey, fileKey, dicFileLocalUsersAndGroups, dicNewFile)
                             End If
                         Next
 
@@ -72,12 +72,12 @@ Partial Public Class BuiltinReports
                             If Not IsGuestAccount(fileKey) Then
                                 If localKey = "S-1-5-11" Then
                                     alUsersAndGroups.Add("Authenticated Users")
-                                    AddMemberPermissions(localKey, fileKey, dicFileLocalUsersAndGroups, dicNewFile)
+                                    MergeGroupPermissionToUser(localKey, fileKey, dicFileLocalUsersAndGroups, dicNewFile)
 
                                 End If
                             End If
                             If localKey = "S-1-1-0" Then
-                                AddMemberPermissions(localKey, fileKey, dicFileLocalUsersAndGroups, dicNewFile)
+                                MergeGroupPermissionToUser(localKey, fileKey, dicFileLocalUsersAndGroups, dicNewFile)
                             End If
                         Next
 
@@ -132,20 +132,20 @@ Partial Public Class BuiltinReports
             '//
             Dim query As String
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.NTFSAuditor_BackEnd_Type.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' Only the [SecFolder/FilePath] column gets the shortened path. It is shortened
                 ' when trimming is requested and the path is longer than 240 characters.
                 ' [FullFolderPath] always receives the untrimmed folderPath.
                 GetLocationPath(folderPath, locationPath, trimLongPath)
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.NTFSAuditor_BackEnd_Type.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If (trimLongPath) AndAlso locationPath.Length > 240 AndAlso locationPath.Length > 240 Then
                         locationPath = CreateTrimmedPath(locationPath)
                     End If
                 End If
-                query = "INSERT INTO " & tableName & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Effective Permissions],[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) VALUES (" & SqlUtility.Quotes(hostName) & "," & SqlUtility.Quotes(shareName) & "," & SqlUtility.Quotes(folderName) & "," & SqlUtility.Quotes(locationPath) & "," & SqlUtility.Quotes(userGroupName) & "," & SqlUtility.Quotes(effectivePermissions) & "," & SqlUtility.Quotes(accountType) & "," & SqlUtility.Quotes(inheritanceType) & "," & SqlUtility.Quotes(members) & "," & SqlUtility.Quotes(memberType) & "," & SqlUtility.Quotes(subGroupMembers) & "," & SqlUtility.Quotes(folderPath) & ")"
+                query = "INSERT INTO " & tableName & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Effective Permissions],[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) VALUES (" & HfayH.HYMIw.Quotes(hostName) & "," & HfayH.HYMIw.Quotes(shareName) & "," & HfayH.HYMIw.Quotes(folderName) & "," & HfayH.HYMIw.Quotes(locationPath) & "," & HfayH.HYMIw.Quotes(userGroupName) & "," & HfayH.HYMIw.Quotes(effectivePermissions) & "," & HfayH.HYMIw.Quotes(accountType) & "," & HfayH.HYMIw.Quotes(inheritanceType) & "," & HfayH.HYMIw.Quotes(members) & "," & HfayH.HYMIw.Quotes(memberType) & "," & HfayH.HYMIw.Quotes(subGroupMembers) & "," & HfayH.HYMIw.Quotes(folderPath) & ")"
 
-                If mGlob.OpenOLEDBConnection(connection, CurrentPath(DatabaseName)) = True Then
+                If HfayH.HYMIw.OpenOLEDBConnection(connection, CurrentPath(DatabaseName)) = True Then
                     Try
                         Using command As New OleDbCommand()
                             With command
@@ -163,7 +163,7 @@ Partial Public Class BuiltinReports
                         returnStatus = False
                     End Try
                 End If
-                mGlob.CloseOLEDBConnection(connection)
+                HfayH.HYMIw.CloseOLEDBConnection(connection)
             Else
 
                 returnStatus = StoreEffectivePermissionForUserSQL(tableName, hostName, shareName, folderName, folderPath, userGroupName, effectivePermissions, extraInfo1, extraInfo2, accountType, inheritanceType, members, memberType, subGroupMembers, trimLongPath)
@@ -173,7 +173,7 @@ Partial Public Class BuiltinReports
         Finally
             ' This close in Finally also runs on the exception path, so the connection opened
             ' above is released whatever happens.
-            mGlob.CloseOLEDBConnection(connection)
+            HfayH.HYMIw.CloseOLEDBConnection(connection)
             connection = Nothing
             dbWrite = Nothing
             volumeSerial = Nothing
@@ -194,15 +194,15 @@ Partial Public Class BuiltinReports
         Try
             Dim query As String
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.NTFSAuditor_BackEnd_Type.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GetLocationPath(folderPath, locationPath, trimLongPath)
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.NTFSAuditor_BackEnd_Type.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If (trimLongPath) AndAlso locationPath.Length > 240 AndAlso locationPath.Length > 240 Then
                         locationPath = CreateTrimmedPath(locationPath)
                     End If
                 End If
-                query = "INSERT INTO " & tableName & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Effective Permissions],[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) VALUES (" & SqlUtility.Quotes(hostName) & "," & SqlUtility.Quotes(shareName) & "," & SqlUtility.Quotes(folderName) & "," & SqlUtility.Quotes(locationPath) & "," & SqlUtility.Quotes(userGroupName) & "," & SqlUtility.Quotes(effectivePermissions) & "," & SqlUtility.Quotes(accountType) & "," & SqlUtility.Quotes(inheritanceType) & "," & SqlUtility.Quotes(members) & "," & SqlUtility.Quotes(memberType) & "," & SqlUtility.Quotes(subGroupMembers) & "," & SqlUtility.Quotes(folderPath) & ")"
+                query = "INSERT INTO " & tableName & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Effective Permissions],[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) VALUES (" & HfayH.HYMIw.Quotes(hostName) & "," & HfayH.HYMIw.Quotes(shareName) & "," & HfayH.HYMIw.Quotes(folderName) & "," & HfayH.HYMIw.Quotes(locationPath) & "," & HfayH.HYMIw.Quotes(userGroupName) & "," & HfayH.HYMIw.Quotes(effectivePermissions) & "," & HfayH.HYMIw.Quotes(accountType) & "," & HfayH.HYMIw.Quotes(inheritanceType) & "," & HfayH.HYMIw.Quotes(members) & "," & HfayH.HYMIw.Quotes(memberType) & "," & HfayH.HYMIw.Quotes(subGroupMembers) & "," & HfayH.HYMIw.Quotes(folderPath) & ")"
 
                 If connection.State = ConnectionState.Open Then
                     Try
@@ -257,7 +257,7 @@ Partial Public Class BuiltinReports
 
                 ' The table name is qualified with the configured database and the dbo schema, so
                 ' the insert does not depend on the connection's current database.
-                query = "Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & tableName & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Effective Permissions] ,[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) values (" & SqlUtility.Quotes(hostName) & "," & SqlUtility.Quotes(shareName) & "," & SqlUtility.Quotes(folderName) & "," & SqlUtility.Quotes(locationPath) & "," & SqlUtility.Quotes(userGroupName) & "," & SqlUtility.Quotes(effectivePermissions) & "," & SqlUtility.Quotes(accountType) & "," & SqlUtility.Quotes(inheritanceType) & "," & SqlUtility.Quotes(members) & "," & SqlUtility.Quotes(memberType) & "," & SqlUtility.Quotes(subGroupMembers) & "," & SqlUtility.Quotes(folderPath) & ")"
+                query = "Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & tableName & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Effective Permissions] ,[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) values (" & HfayH.HYMIw.Quotes(hostName) & "," & HfayH.HYMIw.Quotes(shareName) & "," & HfayH.HYMIw.Quotes(folderName) & "," & HfayH.HYMIw.Quotes(locationPath) & "," & HfayH.HYMIw.Quotes(userGroupName) & "," & HfayH.HYMIw.Quotes(effectivePermissions) & "," & HfayH.HYMIw.Quotes(accountType) & "," & HfayH.HYMIw.Quotes(inheritanceType) & "," & HfayH.HYMIw.Quotes(members) & "," & HfayH.HYMIw.Quotes(memberType) & "," & HfayH.HYMIw.Quotes(subGroupMembers) & "," & HfayH.HYMIw.Quotes(folderPath) & ")"
 
                 dbWrite = New SqlCommand(query, sqlConnection)
 
@@ -295,13 +295,13 @@ Partial Public Class BuiltinReports
         Dim locationPath As String = String.Empty
         Try
             Dim query As String
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.NTFSAuditor_BackEnd_Type.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GetLocationPath(fullPath, locationPath, trimLongPath)
 
                 If Not IsValidFileSize(CurrentPath(DatabaseName)) Then
                     DatabaseName = SwapDatabase(DatabaseName)
                 End If
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.NTFSAuditor_BackEnd_Type.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If (trimLongPath) AndAlso locationPath.Length > 240 AndAlso locationPath.Length > 240 Then
                         locationPath = CreateTrimmedPath(locationPath)
                     End If
@@ -309,11 +309,11 @@ Partial Public Class BuiltinReports
 
                 query = String.Empty
 
-                ' [Share Path] comes from CurrentSharePath, not from a parameter, so that value
+                ' [Share Path] comes from strShareUNCPath, not from a parameter, so that value
                 ' must be set for the current share before this is called.
-                query = "INSERT INTO " & tableName & "([Host Name],[Share Name],[Folder/File Name],[Folder/File Type],[Folder/File Path],[Owner],[Share Path],[Full Path]) VALUES (" & SqlUtility.Quotes(hostName) & "," & SqlUtility.Quotes(shareName) & "," & SqlUtility.Quotes(folderName) & "," & SqlUtility.Quotes(folderType) & "," & SqlUtility.Quotes(locationPath) & "," & SqlUtility.Quotes(ownerName) & "," & SqlUtility.Quotes(CurrentSharePath) & "," & SqlUtility.Quotes(fullPath) & ")"
+                query = "INSERT INTO " & tableName & "([Host Name],[Share Name],[Folder/File Name],[Folder/File Type],[Folder/File Path],[Owner],[Share Path],[Full Path]) VALUES (" & HfayH.HYMIw.Quotes(hostName) & "," & HfayH.HYMIw.Quotes(shareName) & "," & HfayH.HYMIw.Quotes(folderName) & "," & HfayH.HYMIw.Quotes(folderType) & "," & HfayH.HYMIw.Quotes(locationPath) & "," & HfayH.HYMIw.Quotes(ownerName) & "," & HfayH.HYMIw.Quotes(strShareUNCPath) & "," & HfayH.HYMIw.Quotes(fullPath) & ")"
 
-                returnStatus = ExecuteSingleSQLQuery(CurrentPath(DatabaseName), query, "StoreFileProperties")
+                returnStatus = ExecuteSQL(CurrentPath(DatabaseName), query, "StoreFileProperties")
             Else
 
                 returnStatus = StoreFileProperties_File(tableName, hostName, shareName, folderName, folderType, fullPath, ownerName, trimLongPath)
@@ -403,7 +403,7 @@ Partial Public Class BuiltinReports
             sbPermissionList = New StringBuilder
             accountName = String.Empty
             accountType = String.Empty
-            GetAccountNameAndType(sidObject, AssignedServerName, accountName, accountType, "")
+            TranslateAccountSid(sidObject, AssignedServerName, accountName, accountType, "")
             ' Permission lists are '#'-separated. A user who is an administrator, or whose name
             ' matches the owner without regard to case, gets "Read Permissions" and "Change
             ' Permissions" added.
@@ -439,7 +439,7 @@ Partial Public Class BuiltinReports
 
                     ' Only a successful lookup is cached. A domain whose controller cannot be
                     ' found is looked up again for every user.
-                    AssignedDomainController = GetDCForBuiltinReportsForDomain(strDomainName, dcConnection, dcSearchMode, dcFound, dcEntry, useGlobalCatalog, dcSearcher, dcResult)
+                    AssignedDomainController = GetDomainController(strDomainName, dcConnection, dcSearchMode, dcFound, dcEntry, useGlobalCatalog, dcSearcher, dcResult)
 
                     If AssignedDomainController = String.Empty Then
                         WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "StoreEffectivePermissionForUser")
@@ -456,7 +456,7 @@ Partial Public Class BuiltinReports
                 End If
                 If Not String.IsNullOrEmpty(AssignedDomainController) Then
 
-                    GetAccountADsPath(accountName, accountADsPath)
+                    GetUserADsPath(accountName, accountADsPath)
 
                     If Not String.IsNullOrEmpty(accountADsPath) Then
                         ' When the rights flag is set, the status query passes no explicit
@@ -511,7 +511,7 @@ Partial Public Class BuiltinReports
 
             ' Full control is stored as the single value "Full control". Otherwise each permission
             ' is written on its own line as text, a space and CRLF.
-            If Not HasFullControl(permissions) Then
+            If Not IsFullControlPermission(permissions) Then
                 For index = 0 To permissions.Length - 1
                     If Not String.IsNullOrEmpty(permissions(index)) Then
                         If Not String.IsNullOrEmpty(sbPermissionList.ToString) Then
@@ -525,22 +525,22 @@ Partial Public Class BuiltinReports
 
             ' Only the Access and SQL CE 3.5 backends store a row here. The Access path passes
             ' trimLongPath as False, so its paths are never shortened.
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.NTFSAuditor_BackEnd_Type.AccessDB Then
-                If IsPermissionListEmpty(permissions) AndAlso Not EDWS5Z Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                If IsArrayEmpty(permissions) AndAlso Not EDWS5Z Then
                     StoreEffectivePermissionForUserOLEDB(MtFKiZ, AssignedServerName, shareName, folderName, folderPath, accountName, "", "", "", inheritanceType, "", "", "", False, accountStatus)
                 End If
-                If HasFullControl(permissions) Then
+                If IsFullControlPermission(permissions) Then
                     If Not EDWS5Z Then
                         StoreEffectivePermissionForUserOLEDB(MtFKiZ, AssignedServerName, shareName, folderName, folderPath, accountName, "Full control", "", "", inheritanceType, "", "", "", False, accountStatus)
                     End If
                 ElseIf Not EDWS5Z Then
                     StoreEffectivePermissionForUserOLEDB(MtFKiZ, AssignedServerName, shareName, folderName, folderPath, accountName, sbPermissionList.ToString, "", "", inheritanceType, "", "", "", False, accountStatus)
                 End If
-            ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.NTFSAuditor_BackEnd_Type.SQLCE35DB Then
-                If IsPermissionListEmpty(permissions) AndAlso Not EDWS5Z Then
+            ElseIf ADConnectionManager.BackEndDatabase = NTFSAuditor_BackEnd_Type.SQLCE35DB Then
+                If IsArrayEmpty(permissions) AndAlso Not EDWS5Z Then
                     StoreEffectivePermissionForUser(MtFKiZ, AssignedServerName, shareName, folderName, folderPath, accountName, "", "", "", accountStatus, inheritanceType, "", "", "", reportedValues)
                 End If
-                If HasFullControl(permissions) Then
+                If IsFullControlPermission(permissions) Then
                     If Not EDWS5Z Then
                         StoreEffectivePermissionForUser(MtFKiZ, AssignedServerName, shareName, folderName, folderPath, accountName, "Full control", "", "", accountStatus, inheritanceType, "", "", "", reportedValues)
                     End If
@@ -551,7 +551,7 @@ Partial Public Class BuiltinReports
 
             ' The values collected by the SQL CE writes are joined with ';' and passed to
             ' StoreFolderSecurity once per SID.
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.NTFSAuditor_BackEnd_Type.SQLCE35DB Then
+            If ADConnectionManager.BackEndDatabase = NTFSAuditor_BackEnd_Type.SQLCE35DB Then
                 reportedValue = String.Empty
                 If reportedValues.Count > 0 Then
                     reportedValue = String.Join(";", reportedValues.ToArray)

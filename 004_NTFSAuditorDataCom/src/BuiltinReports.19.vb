@@ -74,24 +74,24 @@ Partial Public Class BuiltinReports
             dctParsedExplicitAndInheritedPermListForSID.TryGetValue(sid + "$AllowNI", strAllowNI)
             dctParsedExplicitAndInheritedPermListForSID.TryGetValue(sid + "$DenyNI", strDenyNI)
 
-            strAllow = MergeStringWithHash(strAllow)
-            strDeny = MergeStringWithHash(strDeny)
-            strAllowNI = MergeStringWithHash(strAllowNI)
-            strDenyNI = MergeStringWithHash(strDenyNI)
+            strAllow = RemoveDuplicatePermissions(strAllow)
+            strDeny = RemoveDuplicatePermissions(strDeny)
+            strAllowNI = RemoveDuplicatePermissions(strAllowNI)
+            strDenyNI = RemoveDuplicatePermissions(strDenyNI)
 
             ' The first merge result is appended to the $AllowNI text. The second merge then takes
             ' the inherited and non-inherited results together against $DenyNI, so these steps
             ' must stay in this order.
-            MergeDictionaryWithHash(strAllow, strDeny, strTemp)
+            ComputeEffectivePermissions(strAllow, strDeny, strTemp)
 
             strAllowNI = strAllowNI + strTemp
-            MergeDictionaryWithHash(strAllowNI, strDenyNI, strComment)
+            ComputeEffectivePermissions(strAllowNI, strDenyNI, strComment)
 
-            strComment = MergeStringWithHash(strComment)
+            strComment = RemoveDuplicatePermissions(strComment)
 
             strTemp = ""
             strTemp = strTemp + strComment
-            strTemp = MergeStringWithHash(strTemp)
+            strTemp = RemoveDuplicatePermissions(strTemp)
 
             Dim sidd As SecurityIdentifier
             sidd = New SecurityIdentifier(sid)
@@ -101,7 +101,7 @@ Partial Public Class BuiltinReports
             Dim strAcctFriendlyName As String = String.Empty
             Dim strAcctClassName As String = String.Empty
 
-            GetObjectType(sidd, AssignedServerName, strAcctFriendlyName, strAcctClassName, acctPrincipalName)
+            TranslateAccountSid(sidd, AssignedServerName, strAcctFriendlyName, strAcctClassName, acctPrincipalName)
 
             If strAcctClassName = "User" Then
 
@@ -169,7 +169,7 @@ Partial Public Class BuiltinReports
 
                 ' Administrators and the single account named in adsPerformanceAnalyzerUsers
                 ' (compared ignoring case) get these two rights appended after the merge. They
-                ' then pass through the final MergeStringWithHash with the rest.
+                ' then pass through the final RemoveDuplicatePermissions with the rest.
                 If IsMemberOfAdminstrator(strAcctFriendlyName, domaininfo) Then
                     strTemp = strTemp + "Read Permissions#Change Permissions#"
                 End If
@@ -181,7 +181,7 @@ Partial Public Class BuiltinReports
             End If
 
             If (strAcctClassName = "User" AndAlso Not String.IsNullOrEmpty(explicitDomainControllerName)) Then
-                GetAccountStatus(strAcctFriendlyName, strAccount, acctPrincipalName, explicitDomainControllerName, strUserName, strPassword, isUserHasRights)
+                GetUserADsPath(strAcctFriendlyName, strAccount, acctPrincipalName, explicitDomainControllerName, strUserName, strPassword, isUserHasRights)
 
                 If Not String.IsNullOrEmpty(strAccount) Then
 
@@ -210,7 +210,7 @@ Partial Public Class BuiltinReports
 
             End If
 
-            strTemp = MergeStringWithHash(strTemp)
+            strTemp = RemoveDuplicatePermissions(strTemp)
             ' Permission lists are names each ended by '#'. "Read Permissions#Change Permissions#"
             ' splits into "Read Permissions", "Change Permissions" and a trailing empty entry,
             ' which the loop below skips. An empty strTemp splits into one empty entry.
@@ -263,7 +263,7 @@ Partial Public Class BuiltinReports
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = Enums.DBServerTypes.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 ' This check is a separate If, not part of the chain below. A full-control account
                 ' can therefore get this row with empty permission text as well as the row written
@@ -282,7 +282,7 @@ Partial Public Class BuiltinReports
                     End If
                 End If
 
-            ElseIf ADConnectionManager.BackEndDatabase = Enums.DBServerTypes.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 ' These blocks are independent in the same way as in the Access branch. Here this
                 ' write and the last one test m_ValidAccounts, while the middle one tests
@@ -291,16 +291,16 @@ Partial Public Class BuiltinReports
                     ' WriteEffectivePermissionsSQLServer takes the status text before the access
                     ' type, the reverse of the Access writer's order. It is given
                     ' lstToWriteEffectivePermission, which is joined and bulk-written below.
-                    WriteEffectivePermissionsSQLServer(m_DatabasePath, AssignedServerName, strShareName, strFolderName, strFolderPath, strAcctFriendlyName, "", "", "", accountStatusOutput, strAccessType, "", "", "", lstToWriteEffectivePermission)
+                    StoreEffectivePermissionForUser(m_DatabasePath, AssignedServerName, strShareName, strFolderName, strFolderPath, strAcctFriendlyName, "", "", "", accountStatusOutput, strAccessType, "", "", "", lstToWriteEffectivePermission)
                 End If
 
                 If IsArrayEmpty(lstEffectivePermission) Then
                     If isNeedtoAdd = False Then
-                        WriteEffectivePermissionsSQLServer(m_DatabasePath, AssignedServerName, strShareName, strFolderName, strFolderPath, strAcctFriendlyName, "Full control", "", "", accountStatusOutput, strAccessType, "", "", "", lstToWriteEffectivePermission)
+                        StoreEffectivePermissionForUser(m_DatabasePath, AssignedServerName, strShareName, strFolderName, strFolderPath, strAcctFriendlyName, "Full control", "", "", accountStatusOutput, strAccessType, "", "", "", lstToWriteEffectivePermission)
                     End If
                 Else
                     If m_ValidAccounts = False Then
-                        WriteEffectivePermissionsSQLServer(m_DatabasePath, AssignedServerName, strShareName, strFolderName, strFolderPath, strAcctFriendlyName, stbrDomainNameAndAccountName.ToString, "", "", accountStatusOutput, strAccessType, "", "", "", lstToWriteEffectivePermission)
+                        StoreEffectivePermissionForUser(m_DatabasePath, AssignedServerName, strShareName, strFolderName, strFolderPath, strAcctFriendlyName, stbrDomainNameAndAccountName.ToString, "", "", accountStatusOutput, strAccessType, "", "", "", lstToWriteEffectivePermission)
                     End If
                 End If
 
@@ -310,7 +310,7 @@ Partial Public Class BuiltinReports
             ' Entries are joined with ';', so entries A and B go out as "A;B". Unlike
             ' StoreEffectivePermission, the bulk write runs even when nothing was queued, with an
             ' empty string.
-            If ADConnectionManager.BackEndDatabase = Enums.DBServerTypes.SQLServer Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 Dim totalValue As String = String.Empty
 
                 If lstToWriteEffectivePermission.Count > 0 Then
@@ -375,21 +375,21 @@ Partial Public Class BuiltinReports
                 dctParsedExplicitAndInheritedPermList.TryGetValue(strKey + "$AllowNI", strAllowNI)
                 dctParsedExplicitAndInheritedPermList.TryGetValue(strKey + "$DenyNI", strDenyNI)
 
-                strAllow = MergeStringWithHash(strAllow)
-                strDeny = MergeStringWithHash(strDeny)
-                strAllowNI = MergeStringWithHash(strAllowNI)
-                strDenyNI = MergeStringWithHash(strDenyNI)
+                strAllow = RemoveDuplicatePermissions(strAllow)
+                strDeny = RemoveDuplicatePermissions(strDeny)
+                strAllowNI = RemoveDuplicatePermissions(strAllowNI)
+                strDenyNI = RemoveDuplicatePermissions(strDenyNI)
 
-                MergeDictionaryWithHash(strAllow, strDeny, strTemp)
+                ComputeEffectivePermissions(strAllow, strDeny, strTemp)
 
                 strAllowNI = strAllowNI + strTemp
-                MergeDictionaryWithHash(strAllowNI, strDenyNI, strComment)
+                ComputeEffectivePermissions(strAllowNI, strDenyNI, strComment)
 
-                strComment = MergeStringWithHash(strComment)
+                strComment = RemoveDuplicatePermissions(strComment)
 
                 strTemp = ""
                 strTemp = strTemp + strComment
-                strTemp = MergeStringWithHash(strTemp)
+                strTemp = RemoveDuplicatePermissions(strTemp)
 
                 Dim sid As SecurityIdentifier
                 sid = New SecurityIdentifier(strKey)
@@ -401,7 +401,7 @@ Partial Public Class BuiltinReports
                 Dim strAcctClassName As String = String.Empty
                 Dim acctPrincipalName As String = String.Empty
 
-                GetObjectType(sid, strtServerName, strAcctFriendlyName, strAcctClassName, acctPrincipalName)
+                TranslateAccountSid(sid, strtServerName, strAcctFriendlyName, strAcctClassName, acctPrincipalName)
 
                 lstoAccountlist.Clear()
 
@@ -476,7 +476,7 @@ Partial Public Class BuiltinReports
 
                 End If
 
-                strTemp = MergeStringWithHash(strTemp)
+                strTemp = RemoveDuplicatePermissions(strTemp)
 
                 lstEffectivePermission = Split(strTemp, "#")
 
@@ -497,7 +497,7 @@ Partial Public Class BuiltinReports
 
                 ' Every row here is labelled "Explicitly assigned group" whatever the class. The
                 ' class name goes in the column where the user method writes account status.
-                If ADConnectionManager.BackEndDatabase = Enums.DBServerTypes.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     If IsFullControl(lstEffectivePermission) Then
 
@@ -560,7 +560,7 @@ Partial Public Class BuiltinReports
 
                     End If
 
-                ElseIf ADConnectionManager.BackEndDatabase = Enums.DBServerTypes.SQLServer Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                     If IsFullControl(lstEffectivePermission) Then
 
@@ -577,7 +577,7 @@ Partial Public Class BuiltinReports
 
                         Else
 
-                            WriteEffectivePermissionsSQLServer(m_DatabasePath, strtServerName, strShareName, strFolderName, strFolderPath, strAcctFriendlyName, "", "", "", strAcctClassName, "Explicitly assigned group", strName, strAccountType, pathType, lstToWriteEffectivePermission)
+                            StoreEffectivePermissionForUser(m_DatabasePath, strtServerName, strShareName, strFolderName, strFolderPath, strAcctFriendlyName, "", "", "", strAcctClassName, "Explicitly assigned group", strName, strAccountType, pathType, lstToWriteEffectivePermission)
 
                         End If
 
@@ -598,7 +598,7 @@ Partial Public Class BuiltinReports
 
                         Else
 
-                            WriteEffectivePermissionsSQLServer(m_DatabasePath, strtServerName, strShareName, strFolderName, strFolderPath, strAcctFriendlyName, "Full control", "", "", strAcctClassName, "Explicitly assigned group", strName, strAccountType, pathType, lstToWriteEffectivePermission)
+                            StoreEffectivePermissionForUser(m_DatabasePath, strtServerName, strShareName, strFolderName, strFolderPath, strAcctFriendlyName, "Full control", "", "", strAcctClassName, "Explicitly assigned group", strName, strAccountType, pathType, lstToWriteEffectivePermission)
 
                         End If
 
@@ -615,7 +615,7 @@ Partial Public Class BuiltinReports
 
                     Else
 
-                        WriteEffectivePermissionsSQLServer(m_DatabasePath, strtServerName, strShareName, strFolderName, strFolderPath, strAcctFriendlyName, stbrDomainNameAndAccountName.ToString(), "", "", strAcctClassName, "Explicitly assigned group", strName, strAccountType, pathType, lstToWriteEffectivePermission)
+                        StoreEffectivePermissionForUser(m_DatabasePath, strtServerName, strShareName, strFolderName, strFolderPath, strAcctFriendlyName, stbrDomainNameAndAccountName.ToString(), "", "", strAcctClassName, "Explicitly assigned group", strName, strAccountType, pathType, lstToWriteEffectivePermission)
 
                     End If
 
@@ -623,7 +623,7 @@ Partial Public Class BuiltinReports
             Next
 
             ' One bulk write covers all keys, and it runs only when at least one entry was queued.
-            If (ADConnectionManager.BackEndDatabase = Enums.DBServerTypes.SQLServer) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
 
                 Dim total As String = String.Empty
 
@@ -768,7 +768,7 @@ Partial Public Class BuiltinReports
                         strGroupFullName = adsPerformanceAnalyzeruser.Path()
                         strGroupFullName = Trim(strGroupFullName.Replace(GroupProvider, ""))
                         If IsLocalGroup(strGroupFullName) Then
-                            If GetUserMembershipFromLocalgroups(strGroupFullName, userDomain, strFullPath) Then
+                            If GetMembershipForLocalGroups(strGroupFullName, userDomain, strFullPath) Then
                                 bolAuthenticated = True
                                 Exit For
                             End If
@@ -871,39 +871,5 @@ Partial Public Class BuiltinReports
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetGroupHolder")
         End Try
     End Sub
-
-    ''' <summary>
-    ''' Case-insensitive test of whether includingpath occurs within Path. An empty includingpath
-    ''' matches every path. A Nothing argument throws on ToUpper, which is logged and gives False.
-    ''' </summary>
-    Private Function IsFormattedPath(ByRef Path As String, ByRef includingpath As String) As Boolean
-        Dim bolPathMatched As Boolean = False
-        Dim strPath As String = String.Empty
-        Dim TextToFind As String = String.Empty
-
-        Try
-
-            strPath = Path
-            TextToFind = includingpath
-            strPath = strPath.ToUpper
-            TextToFind = TextToFind.ToUpper
-            If strPath.Contains(TextToFind) Then
-                bolPathMatched = True
-            End If
-
-        Catch ex As Exception
-
-            WriteToLog(Err.Number, Err.Description, "Built-in Reports", "IsFormattedPath")
-
-        Finally
-
-            TextToFind = Nothing
-            strPath = Nothing
-
-        End Try
-
-        Return bolPathMatched
-
-    End Function
 
 End Class

@@ -64,7 +64,7 @@ Partial Public Class BuiltinReports
                 type = String.Empty
                 ' Keys are the SID string plus a suffix, for example "S-1-5-32-544$Allow".
                 ' TryGetValue sets its output to Nothing when a key is absent, so the String.Empty
-                ' set above does not survive a miss and ModifyPermissionStrings receives Nothing.
+                ' set above does not survive a miss and RemoveDuplicatePermissions receives Nothing.
                 ' The NI variables are not reset per SID, but they are always overwritten here, so
                 ' nothing carries over from the previous SID.
                 GroupCon.TryGetValue(sidfile & ALLOW, AllowAce)
@@ -72,26 +72,26 @@ Partial Public Class BuiltinReports
                 GroupCon.TryGetValue(sidfile & "$AllowNI", AllowNonInherited)
                 GroupCon.TryGetValue(sidfile & "$DenyNI", denyNonInherited)
 
-                AllowAce = ModifyPermissionStrings(AllowAce)
-                denyAce = ModifyPermissionStrings(denyAce)
-                AllowNonInherited = ModifyPermissionStrings(AllowNonInherited)
-                denyNonInherited = ModifyPermissionStrings(denyNonInherited)
+                AllowAce = RemoveDuplicatePermissions(AllowAce)
+                denyAce = RemoveDuplicatePermissions(denyAce)
+                AllowNonInherited = RemoveDuplicatePermissions(AllowNonInherited)
+                denyNonInherited = RemoveDuplicatePermissions(denyNonInherited)
 
                 ' The first pass weighs every allow against every deny for this SID, and its
                 ' result is appended to the non-inherited allow string. The second pass then
                 ' weighs that combined string against the non-inherited denies only. Changing this
                 ' order changes which denies reach the stored value.
-                GetEffectivePermssions(AllowAce, denyAce, type)
+                ComputeEffectivePermissions(AllowAce, denyAce, type)
                 AllowNonInherited &= type
-                GetEffectivePermssions(AllowNonInherited, denyNonInherited, combinedNonInherited)
+                ComputeEffectivePermissions(AllowNonInherited, denyNonInherited, combinedNonInherited)
 
-                combinedNonInherited = ModifyPermissionStrings(combinedNonInherited)
+                combinedNonInherited = RemoveDuplicatePermissions(combinedNonInherited)
 
                 ' Only the normalised second-pass result is stored. The first-pass result reaches
                 ' it solely through the append above.
                 type = ""
                 type = type & combinedNonInherited
-                type = ModifyPermissionStrings(type)
+                type = RemoveDuplicatePermissions(type)
 
                 ' A key that is not a SID string throws here. The Catch below then ends the loop,
                 ' so no later SID in the dictionary gets a row.
@@ -101,13 +101,13 @@ Partial Public Class BuiltinReports
 
                 ' Only groupname is cleared per SID; usersid keeps whatever the previous iteration
                 ' left in it.
-                GetusergroupDomainNameFromSID(sidFilePath, AssignedServerName, groupname, usersid, "")
+                TranslateAccountSid(sidFilePath, AssignedServerName, groupname, usersid, "")
 
                 ' Permission names are separated by "#" and empty segments are skipped. For
                 ' "Read#Write" the stored text is "Read " & vbNewLine & "Write " & vbNewLine.
                 Permissionsplitter = Split(type, "#")
 
-                If Not HasFullControl(Permissionsplitter) Then
+                If Not IsFullControlPermission(Permissionsplitter) Then
                     For d = 0 To Permissionsplitter.Length - 1
                         If Not String.IsNullOrEmpty(Permissionsplitter(d)) Then
                             If Not String.IsNullOrEmpty(val1.ToString) Then
@@ -120,12 +120,12 @@ Partial Public Class BuiltinReports
                     Next
                 End If
 
-                If CheckArrayIsEmpty(Permissionsplitter) Then
+                If IsArrayEmpty(Permissionsplitter) Then
                 End If
 
                 ' When full control is present, the literal "Full control" is stored and the built
                 ' list is not used.
-                If HasFullControl(Permissionsplitter) Then
+                If IsFullControlPermission(Permissionsplitter) Then
                     StoreFolderSecuritySQL(strFolderSecurity, AssignedServerName, SharePath, FolderPath, finalfoldername, groupname, "Full control", "", "", "Explicitly assigned group", "", "", "", False, usersid)
                 Else
                     StoreFolderSecuritySQL(strFolderSecurity, AssignedServerName, SharePath, FolderPath, finalfoldername, groupname, val1.ToString, "", "", "Explicitly assigned group", "", "", "", False, usersid)
@@ -581,9 +581,9 @@ Partial Public Class BuiltinReports
             ' string match. Otherwise it returns False.
             If AssignedServerName = AssignedDomainController Then
                 GetGroupNameFromSID(CurrentGroupSID, AssignedServerName, GroupName)
-                GetADsPathFromName("BUILTIN/ADMINISTRATORS", AdminPath)
+                GetUserADsPath("BUILTIN/ADMINISTRATORS", AdminPath)
                 If AdminPath <> "" Then
-                    GetADsPathFromName(GroupName, GroupPath)
+                    GetUserADsPath(GroupName, GroupPath)
                     If GroupPath <> "" Then
                         GetGroupTokenFrompath(AdminPath, AdminToken)
                         GetGroupTokenFrompath(GroupPath, GroupToken)
@@ -695,7 +695,7 @@ Partial Public Class BuiltinReports
         Dim SQLQuery As String
         Dim Dupquery As String = String.Empty
         Try
-            GetSecFolderPath(FullFolderPath, Dupquery, SentToXls)
+            GetLocationPath(FullFolderPath, Dupquery, SentToXls)
             If OpenSQLConnection(sqlConnection, "Master") Then
 
                 ' The database and table names are concatenated into the text because identifiers
@@ -764,7 +764,7 @@ Partial Public Class BuiltinReports
 
         Try
 
-            GetSecFolderPath(FullFolderPath, dupquery, SentToXls)
+            GetLocationPath(FullFolderPath, dupquery, SentToXls)
 
             SelectQuery = "SELECT * FROM [" & ADConnectionManager.GetSQLDBName() & "]" & ".dbo." & TableName & " Where 1=2"
 

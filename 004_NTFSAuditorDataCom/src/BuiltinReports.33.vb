@@ -95,7 +95,6 @@ Partial Public Class BuiltinReports
             If varShareFoldersList.Length <= 0 Then Exit Function
 
             For i = 0 To varShareFoldersList.Length - 1
-                Dim strShareUNCPath As String
                 strShareUNCPath = varShareFoldersList(i)
 
                 Dim strtmpFolderPath As String
@@ -298,11 +297,11 @@ Partial Public Class BuiltinReports
             End If
 
             If String.Equals(ReportId, "Report219", StringComparison.InvariantCultureIgnoreCase) Then
-                If IsFilteredRecord(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", "", False) Then
+                If StoreFolderProperties(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", "", False) Then
                     GetProcessUserAndGroupFromAceList(strShareFolderName, shareFolderCheck, strSharePath, strShareName, strFolderOwner, DomainName)
                 End If
             ElseIf Not IsFolderExists(strSharePath) Then
-                If IsFilteredRecord(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", "", False) Then
+                If StoreFolderProperties(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", "", False) Then
                     GetProcessUserAndGroupFromAceList(strShareFolderName, shareFolderCheck, strSharePath, strShareName, strFolderOwner, DomainName)
                 End If
 
@@ -321,21 +320,21 @@ Partial Public Class BuiltinReports
                             ' Report222 a row is written only if iMWy is True at one of the
                             ' two checks.
                             If iMWy Then
-                                IsFilteredRecord(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", strIsInherited, False)
+                                StoreFolderProperties(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", strIsInherited, False)
                                 WriteReportData(MtFKiZ, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strIsInherited, strApplyTo, strIsIncludeSubfolder, strNTFSPermission, strAce, "", "", "", "", "", "", False, "")
                             Else
                                 GetSelectedAccountsFromDB(ReportId, strShareUNCPath, MainTable, MtFKiZ)
                                 If iMWy Then
-                                    IsFilteredRecord(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", strIsInherited, False)
+                                    StoreFolderProperties(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", strIsInherited, False)
                                     WriteReportData(MtFKiZ, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strIsInherited, strApplyTo, strIsIncludeSubfolder, strNTFSPermission, strAce, "", "", "", "", "", "", False, "")
                                 End If
                             End If
                         Else
-                            IsFilteredRecord(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", strIsInherited, False)
+                            StoreFolderProperties(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", strIsInherited, False)
                             WriteReportData(MtFKiZ, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strIsInherited, strApplyTo, strIsIncludeSubfolder, strNTFSPermission, strAce, "", "", "", "", "", "", False, "")
                         End If
                     Else
-                        IsFilteredRecord(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", strIsInherited, False)
+                        StoreFolderProperties(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", strIsInherited, False)
                         WriteReportData(MtFKiZ, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strIsInherited, strApplyTo, strIsIncludeSubfolder, strNTFSPermission, strAce, "", "", "", "", "", "", False, "")
                     End If
                 End If
@@ -355,7 +354,7 @@ Partial Public Class BuiltinReports
                     ' On SQLite the long-path message is shortened, and the names are cut to
                     ' 200, 200 and 170 characters before " <message> " is appended. For
                     ' example, a 250-character path keeps its first 170.
-                    If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.enumBackEndDatabase.Sqlite Then
+                    If ADConnectionManager.BackEndDatabase = NTFSAuditor_BackEnd_Type.Sqlite Then
                         If Ex = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
                             Ex = "The specified path, file name, or both are too long."
                         End If
@@ -364,7 +363,7 @@ Partial Public Class BuiltinReports
                         If strSharePath.Length >= 170 Then strSharePath = strSharePath.Substring(0, 170)
                     End If
                     ' The final True marks both calls as error rows.
-                    IsFilteredRecord(MainTable, strShareName, strShareFolderName & " <" & Ex & "> ", shareFolderCheck & " <" & Ex & "> ", strSharePath & " <" & Ex & "> ", strFolderOwner, "", strIsInherited, True)
+                    StoreFolderProperties(MainTable, strShareName, strShareFolderName & " <" & Ex & "> ", shareFolderCheck & " <" & Ex & "> ", strSharePath & " <" & Ex & "> ", strFolderOwner, "", strIsInherited, True)
                     WriteReportData(MtFKiZ, strShareName, strShareFolderName & " <" & Ex & "> ", shareFolderCheck & " <" & Ex & "> ", strSharePath & " <" & Ex & "> ", strIsInherited, strApplyTo, strIsIncludeSubfolder, strNTFSPermission, strAce, "", "", "", "", "", "", True, "")
 
                 End If
@@ -498,7 +497,7 @@ Partial Public Class BuiltinReports
             ' The rules were read with SecurityIdentifier as the target type, so every
             ' IdentityReference here is a SID and the DirectCast holds even for accounts that
             ' no longer resolve.
-            GetAccountNameAndType(DirectCast(aclRule.IdentityReference, SecurityIdentifier), strTempServerName, strAccountName, strAccountType, strLookupDomain)
+            TranslateAccountSid(DirectCast(aclRule.IdentityReference, SecurityIdentifier), strTempServerName, strAccountName, strAccountType, strLookupDomain)
 
             If strAccountType = "User" Then
                 ' And evaluates every operand, so strLookupDomain must not come back as
@@ -551,7 +550,7 @@ Partial Public Class BuiltinReports
                         ' so an unresolved domain is looked up and logged again on every later
                         ' ACE.
                         SyncLock gf
-                            CheckDCAndAssignCredentials(strUserDomain, obj, strDCName, strUserName, strPassword, blnIsHasRights)
+                            GetDomainControllerInfo(strUserDomain, obj, strDCName, strUserName, strPassword, blnIsHasRights)
                             If strDCName = String.Empty Then
                                 WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "ProcessUserAndGroupsFromAceList")
                             ElseIf Not gf.ContainsKey(strUserDomain.ToUpper()) Then
@@ -596,7 +595,7 @@ Partial Public Class BuiltinReports
             End If
 
             boolIsOnlyMembership = False
-            strPermission = ConvertPermissionsToCommaSeparatedString(aclRule.FileSystemRights, boolIsOnlyMembership, strFilePermission)
+            strPermission = InterpretAccessMaskBasicRights(aclRule.FileSystemRights, boolIsOnlyMembership, strFilePermission)
 
             'Get the Apply to information
             strApplyTo = CStr(GetApplyTo(CShort(aclRule.InheritanceFlags), CShort(aclRule.PropagationFlags), strFolderPath))

@@ -25,15 +25,15 @@ Partial Public Class BuiltinReports
         strScannedFolders = String.Empty
 
         Try
-            ' The folder column is always the share folder of strSourcePath, the scan root. Every
+            ' The folder column is always the share folder of strShareUNCPath, the scan root. Every
             ' row for one share therefore carries the same folder name.
-            strVulnerabilitiesFolder = GetShareFolderNameFromUNCPath(strSourcePath)
+            strVulnerabilitiesFolder = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strVulnerabilitiesFolder = System.IO.Path.GetFileName(strVulnerabilitiesFolder)
 
             GetRemainingPath(strFolderPath, strScannedFolders)
 
-            If String.Equals(strSourcePath, strFolderPath) Then
-                strVulnerabilitiesSharePath = strSourcePath
+            If String.Equals(strShareUNCPath, strFolderPath) Then
+                strVulnerabilitiesSharePath = strShareUNCPath
                 strVulnerabilitiesServerPath = GetShareFolderNameFromUNCPath(strFolderPath)
                 strVulnerabilitiesServerPath = System.IO.Path.GetFileName(strVulnerabilitiesServerPath)
             Else
@@ -67,7 +67,7 @@ Partial Public Class BuiltinReports
                 WriteToStatusFile(Me.ValidatorInfo, strFolderPath)
             End If
             ' Access rows are written only when the main-table row was accepted.
-            If WriteToReportMainTable(Me.MainTable, strServerName, strVulnerabilitiesFolder, strVulnerabilitiesServerPath, strFolderPath, strDomainController, "", "", False) = True Then
+            If StoreFolderProperties(Me.MainTable, strServerName, strVulnerabilitiesFolder, strVulnerabilitiesServerPath, strFolderPath, strDomainController, "", "", False) = True Then
                 GetObjectFolderPermissionsForOrphaned(strVulnerabilitiesFolder, strVulnerabilitiesServerPath, strFolderPath, strServerName, strDomainController, strDomainName)
             End If
 
@@ -103,8 +103,8 @@ Partial Public Class BuiltinReports
                     End If
                     ' The same message is appended to the folder, server path and path columns.
                     ' The final True marks both rows as error rows.
-                    WriteToReportMainTable(Me.MainTable, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strDomainController, "", strTrustee, True)
-                    WriteToReportSubTable(MtFKiZ, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strTrustee, strAccessRights, strIsInherited, strApplyTo, strAccountType,
+                    StoreFolderProperties(Me.MainTable, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strDomainController, "", strTrustee, True)
+                    StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strTrustee, strAccessRights, strIsInherited, strApplyTo, strAccountType,
                                                   "", "", "", "", "", "",
                                                   strScannedFolders, True, "")
                 End If
@@ -180,11 +180,11 @@ Partial Public Class BuiltinReports
             GetRemainingPath(strPathName, strReportFolderPath)
 
             colFolderPermissionList = objDirectorySecurity.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
-            strVulnerabilitiesFolder = GetShareFolderNameFromUNCPath(strSourcePath)
+            strVulnerabilitiesFolder = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strVulnerabilitiesFolder = System.IO.Path.GetFileName(strVulnerabilitiesFolder)
             For Each objFileSystemAccessRule As FileSystemAccessRule In colFolderPermissionList
 
-                GetTrusteeNameAndObjectType(objFileSystemAccessRule.IdentityReference, strVulnerabilitiesServerPath, strTrustee, strObjectType, "")
+                TranslateAccountSid(objFileSystemAccessRule.IdentityReference, strVulnerabilitiesServerPath, strTrustee, strObjectType, "")
                 ' Only entries whose trustee resolves to UNKNOWN_ACCOUNT (compared without case)
                 ' become report rows. All other entries of the folder are skipped.
                 If String.Equals(strTrustee, UNKNOWN_ACCOUNT, StringComparison.InvariantCultureIgnoreCase) Then
@@ -198,7 +198,7 @@ Partial Public Class BuiltinReports
                     ' Reset for each entry, so the previous entry's value cannot carry over if the
                     ' call leaves it unchanged.
                     blnIsSupported = False
-                    FilerightsFormat = GetFileSystemAccessRightsValue(objFileSystemAccessRule.FileSystemRights, blnIsSupported, strFileSystemAccessRightsCSV)
+                    FilerightsFormat = InterpretAccessMaskBasicRights(objFileSystemAccessRule.FileSystemRights, blnIsSupported, strFileSystemAccessRightsCSV)
                     strApplyDetails = GetApplyTo(objFileSystemAccessRule.InheritanceFlags, objFileSystemAccessRule.PropagationFlags, strPathName)
                     If objFileSystemAccessRule.IsInherited Then
                         strCsvIsInherited = YES
@@ -227,7 +227,7 @@ Partial Public Class BuiltinReports
                             ' When a domain name is given, the lookup runs again for every unknown
                             ' User entry. Its result overwrites AssignedDomainController, which
                             ' the calling code also reads.
-                            AssignedDomainController = GetUsersDomainName(strDomainName, objDomainDN, objSearchParent, blnDomainFound, objSelectedDN, blnReportCancel, objLocatableObject, objOverrideObject)
+                            AssignedDomainController = GetDomainController(strDomainName, objDomainDN, objSearchParent, blnDomainFound, objSelectedDN, blnReportCancel, objLocatableObject, objOverrideObject)
                             If AssignedDomainController = String.Empty Then
                                 WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "VulnerabilitiesACEListForOrphaned")
                             End If
@@ -235,7 +235,7 @@ Partial Public Class BuiltinReports
                         ' Account status is added only when a domain controller is known and a SID
                         ' is found. Otherwise the type column stays as set above, e.g. "User".
                         If Not String.IsNullOrEmpty(AssignedDomainController) Then
-                            GetUserNamefromSid(strTrustee, strSid)
+                            GetSidFromAccountName(strTrustee, strSid)
                             If Not String.IsNullOrEmpty(strSid) Then
                                 If Me.yASZeZ Then
                                     objAccountObjectStatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(strSid, "", "", False, Nothing, Nothing)
@@ -280,9 +280,9 @@ Partial Public Class BuiltinReports
                         Next
                     End If
                     ' The server column comes from AssignedServerName, taken from this path at the
-                    ' top of the method. The folder column comes from strSourcePath, not from
+                    ' top of the method. The folder column comes from strShareUNCPath, not from
                     ' strFolderName.
-                    WriteToReportSubTable(MtFKiZ, AssignedServerName,
+                    StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName,
                                                       strVulnerabilitiesFolder,
                                                         strShareServerPath, strPathName, strTrustee, objAccessMask.ToString(), strCsvIsInherited, strApplyDetails, strVulnerabilitiesDomain, strCsvPrivilege, strCsvUserNames, objAccessDetails.ToString(), strCsvFullNames.ToString(), strCsvEmpTitles.ToString(), strCsvDescriptions.ToString(), strReportFolderPath, False, "")
 
@@ -442,7 +442,7 @@ Skip_dir:
                         End If
                     End If
                     If fsTfN = False Then
-                        InsertSerachListintoSearchTable(ep, subdirectory, "", False, False)
+                        ShowDetailedProgressTrack(ep, subdirectory, "", False, False)
                         lstFolderPath.Add(subdirectory)
 
                         If blnEnumSubFolder = True Then
@@ -538,7 +538,7 @@ Skip_dir:
 
             If Not String.IsNullOrEmpty(strDomainName) Then
                 If blnIsSameDomain = False Then
-                    AssignedDomainController = GetUsersDomainName(strDomainName, objDomainNCDN, objSearchParent, blnDomainFound, objSelectedDN, blnReportCancel, objLocatableObject, objDestinationDN)
+                    AssignedDomainController = GetDomainController(strDomainName, objDomainNCDN, objSearchParent, blnDomainFound, objSelectedDN, blnReportCancel, objLocatableObject, objDestinationDN)
                     If AssignedDomainController = String.Empty Then
                         WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "GetVulnerabilitiesSubFolderForDisableAccount")
                     End If
@@ -546,7 +546,7 @@ Skip_dir:
             End If
             ' The root is inserted and scanned first. The loops below skip entries equal to ep
             ' (case-sensitive compare), so the root is not scanned twice.
-            InsertSerachListintoSearchTable(ep, ep, "", False, False)
+            ShowDetailedProgressTrack(ep, ep, "", False, False)
             GetFolderObjectPermissionsForDisableAccount(strServerName, ep, chkHideIdenticalPermissions, strDomainName)
 
             If Me.IncludeFile Then
@@ -565,7 +565,7 @@ Skip_dir:
                             fsTfN = True
                             Exit Sub
                         End If
-                        InsertSerachListintoSearchTable(ep, strFilepath, "", False, False)
+                        ShowDetailedProgressTrack(ep, strFilepath, "", False, False)
                         If Not String.Equals(strFilepath, ep) Then
                             GetFolderObjectPermissionsForDisableAccount(strServerName, strFilepath, chkHideIdenticalPermissions, strDomainName)
                         End If
@@ -573,20 +573,20 @@ Skip_dir:
 
                 ElseIf lngSubfolderlevel <> 0 Or Me.IncludeLeaf = True Then
                     If Me.IncludeUpto Then
-                        GetIncludeUpto(strPath, 0, lstFolderPath)
+                        ProcessSVFoldersUptoNLevels(strPath, 0, lstFolderPath)
                     ElseIf Me.IncludeOnlyon Then
-                        GetIncludeOnlyon(strPath, 0, lstFolderPath)
+                        ProcessSVFoldersOnlyNLevels(strPath, 0, lstFolderPath)
                     ElseIf Me.IncludeAfter Then
-                        GetIncludeAfter(strPath, 0, lstFolderPath)
+                        ProcessSVFolderAfterNLevles(strPath, 0, lstFolderPath)
                     ElseIf Me.IncludeLeaf Then
-                        GetIncludeLeaf(strPath, lstFolderPath)
+                        ProcessSVFolderLeafNLevels(strPath, lstFolderPath)
                     End If
                     For Each strFilepath As String In lstFolderPath
                         If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) = True Then
                             fsTfN = True
                             Exit Sub
                         End If
-                        InsertSerachListintoSearchTable(ep, strFilepath, "", False, False)
+                        ShowDetailedProgressTrack(ep, strFilepath, "", False, False)
                         If Not String.Equals(strFilepath, ep) Then
                             GetFolderObjectPermissionsForDisableAccount(strServerName, strFilepath, chkHideIdenticalPermissions, strDomainName)
                         End If
@@ -602,7 +602,7 @@ Skip_dir:
                             fsTfN = True
                             Exit Sub
                         End If
-                        InsertSerachListintoSearchTable(ep, strFilepath, "", False, False)
+                        ShowDetailedProgressTrack(ep, strFilepath, "", False, False)
                         If Not String.Equals(strFilepath, ep) Then
                             GetFolderObjectPermissionsForDisableAccount(strServerName, strFilepath, chkHideIdenticalPermissions, strDomainName)
                         End If
@@ -611,13 +611,13 @@ Skip_dir:
                 ElseIf lngSubfolderlevel <> 0 Or Me.IncludeLeaf = True Then
 
                     If Me.IncludeUpto Then
-                        GetIncludeUpto(strPath, 0, lstFolderPath)
+                        ProcessSVFoldersUptoNLevels(strPath, 0, lstFolderPath)
                     ElseIf Me.IncludeOnlyon Then
-                        GetIncludeOnlyon(strPath, 0, lstFolderPath)
+                        ProcessSVFoldersOnlyNLevels(strPath, 0, lstFolderPath)
                     ElseIf Me.IncludeAfter Then
-                        GetIncludeAfter(strPath, 0, lstFolderPath)
+                        ProcessSVFolderAfterNLevles(strPath, 0, lstFolderPath)
                     ElseIf Me.IncludeLeaf Then
-                        GetIncludeLeaf(strPath, lstFolderPath)
+                        ProcessSVFolderLeafNLevels(strPath, lstFolderPath)
                     End If
                     For Each strFilepath As String In lstFolderPath
                         If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) = True Then
@@ -625,7 +625,7 @@ Skip_dir:
                             Exit Sub
                         End If
 
-                        InsertSerachListintoSearchTable(ep, strFilepath, "", False, False)
+                        ShowDetailedProgressTrack(ep, strFilepath, "", False, False)
                         If Not String.Equals(strFilepath, ep) Then
                             GetFolderObjectPermissionsForDisableAccount(strServerName, strFilepath, chkHideIdenticalPermissions, strDomainName)
                         End If
@@ -672,13 +672,13 @@ Skip_dir:
         strScannedFolders = String.Empty
 
         Try
-            strVulnerabilitiesFolder = GetShareFolderNameFromUNCPath(strSourcePath)
+            strVulnerabilitiesFolder = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strVulnerabilitiesFolder = System.IO.Path.GetFileName(strVulnerabilitiesFolder)
 
             GetRemainingPath(strFolderPath, strScannedFolders)
 
-            If String.Equals(strSourcePath, strFolderPath) Then
-                strVulnerabilitiesSharePath = strSourcePath
+            If String.Equals(strShareUNCPath, strFolderPath) Then
+                strVulnerabilitiesSharePath = strShareUNCPath
                 strVulnerabilitiesServerPath = GetShareFolderNameFromUNCPath(strFolderPath)
                 strVulnerabilitiesServerPath = System.IO.Path.GetFileName(strVulnerabilitiesServerPath)
             Else
@@ -707,7 +707,7 @@ Skip_dir:
                 Me.ValidatorInfo.OpenStream.WriteLine(strFolderPath)
                 WriteToStatusFile(Me.ValidatorInfo, strFolderPath)
             End If
-            If WriteToReportMainTable(Me.MainTable, strServerName, strVulnerabilitiesFolder, strVulnerabilitiesServerPath, strFolderPath, strDomainController, "", "", False) = True Then
+            If StoreFolderProperties(Me.MainTable, strServerName, strVulnerabilitiesFolder, strVulnerabilitiesServerPath, strFolderPath, strDomainController, "", "", False) = True Then
                 GetObjectFolderPermissionsForDisableAccount(strVulnerabilitiesFolder, strVulnerabilitiesServerPath, strFolderPath, strServerName, strDomainController, strDomainName)
             End If
 
@@ -736,8 +736,8 @@ Skip_dir:
                             strFolderPath = strFolderPath.Substring(0, 170)
                         End If
                     End If
-                    WriteToReportMainTable(Me.MainTable, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strDomainController, "", strTrustee, True)
-                    WriteToReportSubTable(MtFKiZ, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strTrustee, strAccessRights, strIsInherited, strApplyTo, strAccountType,
+                    StoreFolderProperties(Me.MainTable, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strDomainController, "", strTrustee, True)
+                    StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strTrustee, strAccessRights, strIsInherited, strApplyTo, strAccountType,
                                                   "", "", "", "", "", "",
                                                   strScannedFolders, True, "")
                 End If
