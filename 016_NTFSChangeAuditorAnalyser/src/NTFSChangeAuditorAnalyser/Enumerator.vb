@@ -86,24 +86,6 @@ Public Class Enumerator
             WriteToLog(Err.Number, Err.Description, THIS_CLASS, "CollectFolderWithDictionary")
         End Try
     End Function
-    ''' <summary>
-    ''' Lists the user accounts and groups of a computer (the second name, or the first when the
-    ''' second is empty) into tblAllAccounts of the enumeration database, through the suite's network
-    ''' enumerator with the given connect-as account.
-    ''' </summary>
-    Public Sub CollectUsersAndGroups(ByVal strServerName As String, ByVal strDomainName As String, ByVal strUserName As String, ByVal strPassword As String, ByVal blnAppend As Boolean)
-        Dim objARK As Object
-        Try
-            objARK = CreateObject("NTFSSecSuiteSupport.ARKInfo")
-            objARK.bstrInteractive = objDataHandler.GStr_Interactive
-            objARK.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
-            objARK.IsMDB = (ADConnectionManager.BackEndDatabase = 0)
-            objARK.EnumerateObjectsEx(IIf(String.IsNullOrEmpty(strDomainName), strServerName, strDomainName), objDataHandler.CollectionKey, objDataHandler.DbName(MODULE_NAME), strUserName, strPassword)
-            objARK = Nothing
-        Catch ex As Exception
-            WriteToLog(Err.Number, Err.Description, THIS_CLASS, "CollectUsersAndGroups")
-        End Try
-    End Sub
     Private ReadOnly Property VarTables() As String()
         Get
             Dim Arr_TableNames() As String = Nothing
