@@ -16,7 +16,7 @@ Partial Friend Class MainForm
         _addressBarHost.Height = 140
         _addressBarHost.Child = wpfAddressCtrl
         Me.Controls.Add(_addressBarHost)
-        AddHandler wpfAddressCtrl.OnButtonClick, AddressOf OnRibbonButtonClick
+        AddHandler CType(wpfAddressCtrl, NTFSSuiteRibbon.UserControl1).OnButtonClick, AddressOf OnRibbonButtonClick
     End Sub
 
     Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load

@@ -84,10 +84,11 @@ Partial Friend Class MainForm
     Private _pendingTabName As String
     ''' <summary>
     ''' ElementHost is the Windows Forms control that hosts a WPF element. wpfAddressCtrl can only
-    ''' appear on this form through such a host.
+    ''' appear on this form through such a host. Both are held as Object, so the form still loads
+    ''' where WPF is missing; CreateRibbonHost alone names their types.
     ''' </summary>
-    Private _addressBarHost As System.Windows.Forms.Integration.ElementHost
-    Public wpfAddressCtrl As NTFSSuiteRibbon.UserControl1
+    Private _addressBarHost As Object
+    Public wpfAddressCtrl As Object
     Private _isEvaluationCopy As Boolean
     Private _isFiltering As Boolean
 
