@@ -226,6 +226,7 @@ Partial Public Module mGlob
             gblnEvalExpired = oLic.islicExpired
             gStr_EvalMesg = String.Format("This is day {0} of the {1}-day evaluation of {2}.", giNthEvalDay, giMaxEvalDays, strModuleName)
             GStr_EvalExpMesg = String.Format("The {0}-day evaluation of {1} has expired.", giMaxEvalDays, strModuleName)
+            gstrLicenseDescription = gStr_EvalMesg
         Catch ex As Exception
             gblnEvalExpired = True
             WriteToLog(Err.Number, ex.Message, LOG_SOURCE_NAME, "CheckEval")
