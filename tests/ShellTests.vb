@@ -1,0 +1,88 @@
+Imports System.IO
+Imports System.Text.RegularExpressions
+Imports System.Windows.Forms
+Imports NTFSSecurityManagementSuiteCommon
+Imports Xunit
+
+' 008, the main program's shell: its start (first-run settings, the local database check) and the
+' ribbon's dispatcher. The data folder is a temporary one, named by the configuration file the
+' program reads. The shell's classes are the program's own (Friend), so they are reached by name.
+Public Class ShellTests
+
+    Private Shared ReadOnly mShell As Reflection.Assembly = Reflection.Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NTFS Security Management Suite.exe"))
+
+    Private Shared Function Startup(ByVal strMethod As String, ByVal ParamArray objArgs() As Object) As Object
+        Return mShell.GetType("NtfsSecurityReports.StartupModule").GetMethod(strMethod).Invoke(Nothing, objArgs)
+    End Function
+
+    Private ReadOnly mDataFolder As String
+
+    Public Sub New()
+        Dim strRoot As String = Path.Combine(Path.GetTempPath(), "ShellTests-" & Guid.NewGuid().ToString("N"))
+        mDataFolder = Path.Combine(strRoot, "Pelvera NTFS Security Management Suite")
+        Directory.CreateDirectory(Path.Combine(mDataFolder, "Settings"))
+        mGlob.CommonAppDataPath = strRoot
+        mGlob.CommonApplicationPath = Nothing
+        ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = mDataFolder
+        ProductConfiguration.ConfigurationManager.Serialize()
+    End Sub
+
+    <Fact>
+    Public Sub FirstRunSettingsAreWrittenAndReadBackAndTheLocalDatabaseIsChecked()
+        Dim strSettings As String = Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml")
+        Dim objArgs() As Object = {strSettings, False, Nothing, Nothing, False}
+
+        ' As the start writes them on first run.
+        mGlob.CheckandCreateDatabaseSettings(strSettings, "MDB", True, "", "", ADConnectionManager.EnumerationMode, False, ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, "ShowAll", ADConnectionManager.IsADDomainControllers, ADConnectionManager.IsADServers, ADConnectionManager.IsADWorkstations, False)
+
+        Assert.True(File.Exists(Path.Combine(mDataFolder, "Settings", "SQLServerDetails.xml")))
+        Assert.Equal("MDB", Startup("FindDatabase", objArgs))
+        Assert.True(CBool(objArgs(1)))
+        Assert.Equal("ShowAll", Startup("FindShowModules", strSettings))
+
+        Startup("CheckMDAC")
+        Assert.True(File.Exists(Path.Combine(mDataFolder, "NTFSSAMain.lst")))
+        Assert.True(File.Exists(Path.Combine(mDataFolder, "NTFSSAInfo.src")))
+    End Sub
+
+    ''' <summary>Closes every open form but the main window; True when there was one.</summary>
+    Private Shared Function CloseOpenedForms(ByVal frmMain As Form) As Boolean
+        Dim lstForms As New List(Of Form)
+        For Each frmOpen As Form In Application.OpenForms
+            If frmOpen IsNot frmMain Then lstForms.Add(frmOpen)
+        Next
+        For Each frmOpen As Form In lstForms
+            frmOpen.Close()
+        Next
+        Return lstForms.Count > 0
+    End Function
+
+    <Fact>
+    Public Sub EveryRibbonTaskNameOpensItsJob()
+        Dim strRibbon As String = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "023_NTFSSuiteRibbon", "src", "UserControl1.xaml.vb"))
+        Dim lstWithoutJob As New List(Of String)
+        Dim frmMain As Form = Nothing
+
+        For Each objTask As Match In Regex.Matches(strRibbon, "MyControlEventArgs\(\w+, \w+, \w+, ""([^""]+)""\)")
+            Dim strTask As String = objTask.Groups(1).Value
+            ' These two only fold and unfold the ribbon.
+            If strTask = "Collapsed" OrElse strTask = "Expanded" Then Continue For
+            If frmMain Is Nothing OrElse frmMain.IsDisposed Then
+                frmMain = CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.MainForm")), Form)
+                frmMain.Show()
+            End If
+            Dim blnOpened As Boolean = False
+            ' A dialog the job shows is closed from inside its own message loop.
+            Dim tmrClose As New Timer With {.Interval = 500}
+            AddHandler tmrClose.Tick, Sub() blnOpened = CloseOpenedForms(frmMain) Or blnOpened
+            tmrClose.Start()
+            CObj(frmMain).RunRibbonTask(strTask)
+            tmrClose.Stop()
+            blnOpened = CloseOpenedForms(frmMain) Or blnOpened Or frmMain.IsDisposed Or Not frmMain.Visible
+            If Not blnOpened Then lstWithoutJob.Add(strTask)
+        Next
+
+        Assert.Empty(lstWithoutJob)
+    End Sub
+
+End Class
