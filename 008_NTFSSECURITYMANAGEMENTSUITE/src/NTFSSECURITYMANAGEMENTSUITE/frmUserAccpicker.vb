@@ -148,7 +148,7 @@ Public Class frmUserAccpicker
                             Me.RefTreeNode = selectedtv
                             ' IIf evaluates both arguments, so CurrentPath and GetSQLDBName are
                             ' both called whatever the back end is.
-                            AddAllWksAccountsListToListView(selectedtv, strServerName, IIf(ADConnectionManager.BackEndDatabase = ConnectionManager.AccessDB, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName()), False)
+                            AddAllWksAccountsListToListView(selectedtv, strServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName()), False)
                         Else
                             ' In this branch Parent.Parent is Nothing, so strDomainName stays
                             ' empty and Collect receives an empty domain for the credential
@@ -160,7 +160,7 @@ Public Class frmUserAccpicker
                             Collect(strServerName, strDomainName, mGlob.RetrieveDataFromConfiguration(), mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True))
                             Me.ServerName = strServerName
                             Me.RefTreeNode = selectedtv
-                            AddAllWksAccountsListToListView(selectedtv, strServerName, IIf(ADConnectionManager.BackEndDatabase = ConnectionManager.AccessDB, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName()), False)
+                            AddAllWksAccountsListToListView(selectedtv, strServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName()), False)
                         End If
                     ElseIf selectedtv.Parent.Tag = "WKC" Then
                         Dim strDomainName As String = String.Empty
@@ -171,7 +171,7 @@ Public Class frmUserAccpicker
                         Me.ServerName = strServerName
                         Me.RefTreeNode = selectedtv
 
-                        AddAllWksAccountsListToListView(selectedtv, strServerName, IIf(ADConnectionManager.BackEndDatabase = ConnectionManager.AccessDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), False)
+                        AddAllWksAccountsListToListView(selectedtv, strServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), False)
                     End If
                 End If
             End If
@@ -243,7 +243,7 @@ Public Class frmUserAccpicker
                             Me.Collect(strServerName, strDomainName, mGlob.RetrieveDataFromConfiguration(), mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True))
                             Me.RefTreeNode = selectedtv
 
-                            AddAllWksAccountsListToListView(selectedtv, strServerName, IIf(ADConnectionManager.BackEndDatabase = ConnectionManager.AccessDB, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName()), False)
+                            AddAllWksAccountsListToListView(selectedtv, strServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName()), False)
                         Else
                             Dim strDomainName As String = String.Empty
                             If selectedtv.Parent.Parent IsNot Nothing Then
@@ -253,7 +253,7 @@ Public Class frmUserAccpicker
                             'To remember the ServerName & DomainName during Cancel operation.
                             Me.ServerName = strServerName
                             Me.RefTreeNode = selectedtv
-                            AddAllWksAccountsListToListView(selectedtv, strServerName, IIf(ADConnectionManager.BackEndDatabase = ConnectionManager.AccessDB, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName()), False)
+                            AddAllWksAccountsListToListView(selectedtv, strServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName()), False)
                         End If
                     ElseIf selectedtv.Parent.Tag = "WKC" Then
                         Dim strDomainName As String = String.Empty
@@ -264,7 +264,7 @@ Public Class frmUserAccpicker
                         'To remember the ServerName & DomainName during Cancel operation.
                         Me.ServerName = strServerName
                         Me.RefTreeNode = selectedtv
-                        AddAllWksAccountsListToListView(selectedtv, strServerName, IIf(ADConnectionManager.BackEndDatabase = ConnectionManager.AccessDB, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), False)
+                        AddAllWksAccountsListToListView(selectedtv, strServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), False)
                     End If
                 End If
             End If
@@ -345,10 +345,10 @@ Public Class frmUserAccpicker
             ' For SQL Server, the configured table prefix is bracketed with the table name. For
             ' example, prefix "abc_" gives [abc_Enumerationtblstatus]. Access uses [tblstatus]
             ' directly.
-            strTableName = If(ADConnectionManager.BackEndDatabase = ConnectionManager.SqlServerDB, "[" & ADConnectionManager.GetSQLTablesName() & "Enumerationtblstatus]", "[tblstatus]")
+            strTableName = If(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer, "[" & ADConnectionManager.GetSQLTablesName() & "Enumerationtblstatus]", "[tblstatus]")
             'check whether enumeration is required or not
 
-            If Not ReportHelpers.HasData("Select [ReportStatus] from " & strTableName & " where [Src] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & varServers) & " And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("Enumeration-UserGroups"), IIf(ADConnectionManager.BackEndDatabase = ConnectionManager.AccessDB, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName())) Then
+            If Not ReportHelpers.HasData("Select [ReportStatus] from " & strTableName & " where [Src] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & varServers) & " And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("Enumeration-UserGroups"), IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName())) Then
                 ' iLoop only moves from -1 to 0, so the arrays hold at most one server, at index
                 ' 0.
                 iLoop = iLoop + 1
@@ -381,7 +381,7 @@ Public Class frmUserAccpicker
             Enumerator.IsMDB = True
 
             ' Open Recordset based on the back-end database
-            If ADConnectionManager.BackEndDatabase = ConnectionManager.SqlServerDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' "where 1=2" matches no row, so each recordset opens empty but carries the
                 ' table's columns. All three share objConn.
                 If Not ReportHelpers.GetSQLRecordSet(objConn, rsSQLConnct, ADConnectionManager.GetSQLDBName(), "Select * from [" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts] where 1=2") Then
@@ -399,7 +399,7 @@ Public Class frmUserAccpicker
                 Enumerator.rsSQLConnct = rsSQLConnct
                 Enumerator.rsStatus = rsStatus
                 Enumerator.rsErrorInfo = rsErrorInfo
-            ElseIf ADConnectionManager.BackEndDatabase = ConnectionManager.AccessDB Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Enumerator.IsMDB = True
             End If
 
@@ -469,9 +469,9 @@ ExitModule:
             Obj_LR.GObj_DataHandler = StartupModule.GObj_DataHandler
             Obj_LR.ConnectionMGRObject = NTFSSecurityManagementSuiteCommon.mVariables.gobjConnectionMGR
             Obj_LR.PermissionsReportFolderNameWindowHandle = Handle.ToInt32
-            If ADConnectionManager.BackEndDatabase = ConnectionManager.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = ConnectionManager.SqlServerDB Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
@@ -523,9 +523,9 @@ ExitModule:
             arrDomain(ctrI) = strAuthenticatedUser
             arrDName(ctrI) = strPassword
 
-            If ADConnectionManager.BackEndDatabase = ConnectionManager.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = ConnectionManager.SqlServerDB Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
             Obj_LR.Collect(arrServer, arrDomain, arrDName, blnEnumerateDC)
@@ -574,13 +574,13 @@ ExitModule:
         Dim objConn As Object = Nothing
         Dim objRS As Object = Nothing
 
-        If ADConnectionManager.BackEndDatabase = ConnectionManager.AccessDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
-        ElseIf ADConnectionManager.BackEndDatabase = ConnectionManager.SqlServerDB Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
         End If
 
-        If ADConnectionManager.BackEndDatabase = ConnectionManager.AccessDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConn = CreateObject("ADODB.Connection")
             objRS = CreateObject("ADODB.Recordset")
 
@@ -602,7 +602,7 @@ ExitModule:
             End If
 
             ReportHelpers.CloseConnection(objConn)
-        ElseIf ADConnectionManager.BackEndDatabase = ConnectionManager.SqlServerDB AndAlso ReportHelpers.OpenDBConnectionEx(objConn, strDBName) Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer AndAlso ReportHelpers.OpenDBConnectionEx(objConn, strDBName) Then
             If mGlob.OpenRecordsetEx(objConn, objRS, strQuery) Then
                 While Not objRS.EOF
                     If mNODECHECKED = True Then
@@ -628,13 +628,13 @@ ExitModule:
         Dim objConn As Object = Nothing
         Dim objRS As Object = Nothing
 
-        If ADConnectionManager.BackEndDatabase = ConnectionManager.AccessDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
-        ElseIf ADConnectionManager.BackEndDatabase = ConnectionManager.SqlServerDB Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblDCAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
         End If
 
-        If ADConnectionManager.BackEndDatabase = ConnectionManager.AccessDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConn = CreateObject("ADODB.Connection")
             objRS = CreateObject("ADODB.Recordset")
 
@@ -654,7 +654,7 @@ ExitModule:
             End If
 
             ReportHelpers.CloseConnection(objConn)
-        ElseIf ADConnectionManager.BackEndDatabase = ConnectionManager.SqlServerDB AndAlso ReportHelpers.OpenDBConnectionEx(objConn, strDBName) Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer AndAlso ReportHelpers.OpenDBConnectionEx(objConn, strDBName) Then
             If mGlob.OpenRecordsetEx(objConn, objRS, strQuery) Then
                 While Not objRS.EOF
                     If mNODECHECKED = True Then

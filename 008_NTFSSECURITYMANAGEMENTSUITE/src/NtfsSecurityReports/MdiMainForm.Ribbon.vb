@@ -97,6 +97,30 @@ Partial Friend Class MainForm
                 RunSavedPowerSearch()
             Case "SecurityVulnerabilities"
                 RunSecurityVulnerabilitiesReport()
+            Case "Share AllAction"
+                ShowChangeAuditorReport(TaskName, AuditReportType.ShareAllChanges)
+            Case "Access Share"
+                ShowChangeAuditorReport(TaskName, AuditReportType.SharesAccess)
+            Case "Added Share"
+                ShowChangeAuditorReport(TaskName, AuditReportType.SharesAdded)
+            Case "Modified Share"
+                ShowChangeAuditorReport(TaskName, AuditReportType.SharesModified)
+            Case "Deleted Share"
+                ShowChangeAuditorReport(TaskName, AuditReportType.SharesDeleted)
+            Case "Permission Change"
+                ShowChangeAuditorReport(TaskName, AuditReportType.PermissionChange)
+            Case "File System Change"
+                ShowChangeAuditorReport(TaskName, AuditReportType.FileSystemActivity)
+            Case "Owner Reports"
+                ShowChangeAuditorReport(TaskName, AuditReportType.OwnerChange)
+            Case "Users Access Reports"
+                ShowChangeAuditorReport(TaskName, AuditReportType.UserActivity)
+            Case "RealTime EventViewer"
+                ShowEventViewer()
+            Case "Clear History"
+                ClearListenerHistory()
+            Case "Service Controller"
+                ControlListenerService()
             Case "AboutNTFSSecurityManagementSuite"
                 AboutNTFSSecurityManagementSuite()
             Case "Help"
