@@ -341,7 +341,7 @@ NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("ChangeAuditor.dat", True)
         ' Its cost therefore grows with the column count for every painted cell.
         For iColIndex As Integer = 0 To Me.grdReportData.ColumnCount - 2
             Me.grdReportData.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
-            ReportHelpers.MergeSelectedRow(sender, iColIndex, e)
+            App.GridViews.GridViewEnhancer.MergeSelectedRow(sender, iColIndex, e)
         Next
     End Sub
     ''' <summary>

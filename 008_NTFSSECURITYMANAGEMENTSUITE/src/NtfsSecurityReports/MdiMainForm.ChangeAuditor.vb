@@ -42,6 +42,16 @@ Partial Friend Class MainForm
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Opens the event search window; its New Search button asks for the criteria.
+    ''' </summary>
+    Private Sub ShowSearchEvents()
+        Dim objSearch As New frmSearchEventsReports()
+        objSearch.MdiParent = Me
+        objSearch.Show()
+        objSearch.BringToFront()
+    End Sub
+
     Private Sub ShowEventViewer()
         Using objViewer As New frmEventViewer("NTFS Listener Service")
             objViewer.ShowDialog(Me)

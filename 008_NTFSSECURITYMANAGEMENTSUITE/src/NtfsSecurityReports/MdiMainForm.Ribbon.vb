@@ -115,6 +115,8 @@ Partial Friend Class MainForm
                 ShowChangeAuditorReport(TaskName, AuditReportType.OwnerChange)
             Case "Users Access Reports"
                 ShowChangeAuditorReport(TaskName, AuditReportType.UserActivity)
+            Case "Search Events"
+                ShowSearchEvents()
             Case "RealTime EventViewer"
                 ShowEventViewer()
             Case "Clear History"
