@@ -97,6 +97,14 @@ Partial Friend Class MainForm
                 RunSavedPowerSearch()
             Case "SecurityVulnerabilities"
                 RunSecurityVulnerabilitiesReport()
+            Case "PowerExportSecurityVulnerabilities"
+                Dim objSVTask As New TaskSettings
+                objSVTask.Mode = "Create"
+                objSVTask.TaskType = ReportHelpers.TaskKind.TaskTypeSecurityVulnerabilities
+                ReportHelpers.MoveDataForTaskEx("Temp", objSVTask)
+                My.Forms.PowerExportForm.gTaskSettings = objSVTask
+                My.Forms.PowerExportForm.ShowDialog()
+                My.Forms.PowerExportForm = Nothing
             Case "AboutNTFSSecurityManagementSuite"
                 AboutNTFSSecurityManagementSuite()
             Case "Help"
