@@ -168,7 +168,7 @@ Partial Public Class frmPermissionsModifier
         Try
             ' Adding domains applies only in Active Directory enumeration mode; in any other mode
             ' a message is shown and the tree is left as it is.
-            If ADConnectionManager.EnumerationMode = EnumerationType.ActiveDirectoryDomainService Then
+            If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
                 Dim host As String = ""
                 Dim fip As Boolean = False
                 ADConnectionManager.GetBindingOptions(host, fip, Nothing, True)
@@ -454,9 +454,9 @@ Partial Public Class frmPermissionsModifier
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks>If you Change domain it search for domain and fill tree.</remarks>
-    Private Sub AddDomain_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOpenDomain.Click
+    Private Sub AddDomain_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpToolButton.Click
         Try
-            If ADConnectionManager.EnumerationMode = EnumerationType.ActiveDirectoryDomainService Then
+            If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
                 Dim host As String = ""
                 Dim fip As Boolean = False
                 ADConnectionManager.GetBindingOptions(host, fip, Nothing, True)
@@ -489,7 +489,7 @@ Partial Public Class frmPermissionsModifier
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks>When This button is clicked, it search for domain then fill the tree.</remarks>
-    Private Sub RefreshDomainTree_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRefreshDomainTree.Click
+    Private Sub RefreshDomainTree_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteToolButton.Click
         Try
 
             FolderTree.Nodes.Clear()
@@ -509,7 +509,7 @@ Partial Public Class frmPermissionsModifier
 
         myDrives = Directory.GetLogicalDrives
         tvwTrustee.Refresh()
-        tvwTrustee.ImageList = MainForm.img16by16
+        tvwTrustee.ImageList = My.Forms.MainForm.img16by16
 
         If myDrives.Count > 0 Then
 
@@ -714,7 +714,7 @@ Partial Public Class frmPermissionsModifier
         ' stored enumeration options rather than unsaved edits.
         If SettingsTabs.SelectedIndex = 1 Then
             mGlob.GetEnumSettings()
-            If ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationType.DomainServer Then
+            If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                 GroupAccountRadio.Checked = True
                 OnNetBrowserCheckedChanged(sender, e)
             Else
@@ -744,8 +744,8 @@ Partial Public Class frmPermissionsModifier
             If IsNothing(Me.MdiParent) Then
                 ' MainForm must be an MDI container before it is assigned as MdiParent, because
                 ' Windows Forms rejects a parent that is not one.
-                MainForm.IsMdiContainer = True
-                Me.MdiParent = MainForm
+                My.Forms.MainForm.IsMdiContainer = True
+                Me.MdiParent = My.Forms.MainForm
             End If
             If Me.MdiParent.IsMdiContainer = False Then
                 Me.MdiParent.IsMdiContainer = True

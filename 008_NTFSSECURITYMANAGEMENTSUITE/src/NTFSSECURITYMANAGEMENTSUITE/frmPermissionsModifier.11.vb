@@ -38,7 +38,7 @@ Partial Public Class frmPermissionsModifier
             EnterpriseTree.Nodes.Clear()
 
             If GroupAccountRadio.Checked = True Then
-                ADConnectionManager.EnumerationMode = Pelvera.NTFSManager.Analyser.EnumerationModes.NETAPI
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
                 AllowCheckBox.Enabled = False
                 DenyCheckBox.Enabled = False
                 InheritCheckBox.Enabled = False
@@ -51,7 +51,7 @@ Partial Public Class frmPermissionsModifier
                 InheritCheckBox.Checked = ADConnectionManager.IsADWorkstations
                 DenyCheckBox.Checked = ADConnectionManager.IsADServers
                 AllowCheckBox.Checked = ADConnectionManager.IsADDomainControllers
-                ADConnectionManager.EnumerationMode = Pelvera.NTFSManager.Analyser.EnumerationModes.ADAPI
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration
             End If
 
             NtfsSecurityReports.ReportHelpers.FillTreeWithDomainsEXWithSeperator(EnterpriseTree, False, False, "computers", False)
@@ -109,7 +109,7 @@ Partial Public Class frmPermissionsModifier
         End If
     End Sub
 
-    Private Sub OnConnectClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnconnect.Click
+    Private Sub OnConnectClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ApplyButton.Click
         Try
             If ValidateConnectionInput() = True Then
                 ' "MakeConnection" must match the Case in OnProcessStarted, or nothing runs.
@@ -377,7 +377,7 @@ Partial Public Class frmPermissionsModifier
 #End Region
 
 #Region "NODE NAVIGATION EVENT HANDLERS"
-    Private Sub OnSaveDomainServersClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tlbbtnAddShare.Click
+    Private Sub OnSaveDomainServersClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BrowseButton.Click
         Dim sSelectedDomainList As Dictionary(Of String, String) = New Dictionary(Of String, String)
         Dim stDomain As String = ""
         Dim strShareName As String = ""
@@ -404,9 +404,9 @@ Partial Public Class frmPermissionsModifier
             ' The enumeration mode is set again from the radios before it is written to
             ' SQLServerDetails.xml.
             If GroupAccountRadio.Checked = True Then
-                ADConnectionManager.EnumerationMode = Pelvera.NTFSManager.Analyser.EnumerationModes.NETAPI
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
             ElseIf UserAccountRadio.Checked = True Then
-                ADConnectionManager.EnumerationMode = Pelvera.NTFSManager.Analyser.EnumerationModes.ADAPI
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration
             End If
             mGlob.CheckandCreateDatabaseSettings(System.IO.Path.Combine(mGlob.CurrentPath1("Settings", True), "SQLServerDetails.xml"), "MDB", False, "", "", ADConnectionManager.EnumerationMode, False, ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, "ShowAll", ADConnectionManager.IsADDomainControllers, ADConnectionManager.IsADServers, ADConnectionManager.IsADWorkstations, True)
             NtfsSecurityReports.StartupModule.WriteExistingConnection(System.IO.Path.Combine(mGlob.CurrentPath1("Settings", True), "ConnectionDetails.xml"))
@@ -455,7 +455,7 @@ Partial Public Class frmPermissionsModifier
         Next
     End Sub
 
-    Private Sub HideActionPane(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnclose.Click
+    Private Sub HideActionPane(ByVal sender As Object, ByVal e As System.EventArgs) Handles HelpPictureBox.Click
         _actionPaneVisible = False
         fraActionPane.Visible = False
         DetailPanel.Width = ActionToolStrip.Width
@@ -532,14 +532,14 @@ Partial Public Class frmPermissionsModifier
         objfrmEnumerate.lblDomainName.Text = "       Domain Name: "
         ' EvalRestrictionvalue is used here as the x position of the domain label.
         objfrmEnumerate.lblDomainName.Location = New Point(EvalRestrictionvalue, 64)
-        objfrmEnumerate.OperationMode = NTFSSecurityManagementSuiteCommon.OperationModes.AddDomain
+        objfrmEnumerate.OperationMode = NTFSSecurityManagementSuiteCommon.frmEnumeration.Mode.Create
         If objfrmEnumerate.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ADConnectionManager.LoadExistingConnection(frmConfigurationSettings.PermissionsGrid)
             NtfsSecurityReports.ReportHelpers.FillTreeWithDomainsEXWithSeperator(EnterpriseTree, False, False, "unchecked", False)
         End If
     End Sub
 
-    Private Sub OnRefreshClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tlbbtnRefershDomainTree.Click
+    Private Sub OnRefreshClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Refresh.Click
         Try
             ' The tree is cleared first so the refill does not duplicate domains.
             EnterpriseTree.Nodes.Clear()
@@ -557,17 +557,17 @@ Partial Public Class frmPermissionsModifier
     ''' These are presetings that are to be done before execution of the module resulting in setting the 
     ''' default settings.
     ''' </summary>
-    Public Sub ResetPreviousItems(ByRef objUserProfileInfoObject As ShareProfileInfo)
+    Public Sub ResetPreviousItems(ByRef objUserProfileInfoObject As NTFSSuiteDomainScanner.ShareProfileInfo)
         ' ByRef, so a Nothing argument is replaced with a new ShareProfileInfo in the caller.
         Try
             If IsNothing(objUserProfileInfoObject) Then
-                objUserProfileInfoObject = New ShareProfileInfo
+                objUserProfileInfoObject = New NTFSSuiteDomainScanner.ShareProfileInfo
             End If
-            objUserProfileInfoObject.OperationMode = ScanMode.NewScan
+            objUserProfileInfoObject.OperationMode = 0
             objUserProfileInfoObject.ProfileName = String.Empty
             objUserProfileInfoObject.ErrorLogFile = mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
             objUserProfileInfoObject.AppPath = mGlob.CurrentPath("", False)
-            If (ADConnectionManager.BackEndDatabase = Pelvera.NTFSManager.Analyser.BackEndDatabase.MDB) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 objUserProfileInfoObject.DatabasePath = System.IO.Path.Combine(mGlob.CurrentPath("", False), "SavedShareProfile.dat")
             Else
                 objUserProfileInfoObject.DatabasePath = ADConnectionManager.GetSQLDBName()

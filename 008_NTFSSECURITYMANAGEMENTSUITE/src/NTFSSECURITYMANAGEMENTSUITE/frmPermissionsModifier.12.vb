@@ -220,7 +220,7 @@ Partial Public Class frmPermissionsModifier
         'Grp Box Enterprise Management
         '---------------------------------------------------------------
     End Sub
-    Private Sub RefreshDomainTree(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles llb.Click
+    Private Sub RefreshDomainTree(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ScanToolButton.Click
 
         Try
             'Clear the tvw nodes.
@@ -406,7 +406,7 @@ Partial Public Class frmPermissionsModifier
                     ElseIf TempProfileTable.Rows.Count > 0 Then
                         ldrow = Nothing
                         If Not ConnectInfo Is Nothing Then
-                            If ConnectInfo.OperationMode = ConnectionMode.USE_EXISTING Then
+                            If ConnectInfo.OperationMode = 1 Then
                                 ' Rows.Find needs a primary key on TempProfileTable. The lookup
                                 ' uses ConnectInfo.DomainName, not the selected name, and only in
                                 ' USE_EXISTING mode.

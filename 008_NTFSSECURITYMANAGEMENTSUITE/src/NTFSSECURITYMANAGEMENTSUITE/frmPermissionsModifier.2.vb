@@ -38,7 +38,7 @@ Partial Public Class frmPermissionsModifier
 
 #Region "Public Propertes"
 
-	Private WithEvents mobjProcessingDialog As ProcessingDialog
+	Private WithEvents mobjProcessingDialog As NtfsSecurityReports.ProgressDialogController
 	Private WithEvents mobjupdateDialog As ProgressDialogController
 
 	''' <summary>
@@ -90,15 +90,6 @@ Partial Public Class frmPermissionsModifier
 		End Get
 		Set
 			_isRefreshing = Value
-		End Set
-	End Property
-
-	Public Property BRSelectionInfoObject() As NTFSSecurityManagementSuiteCommon.PermissionManagerinfo
-		Get
-			Return _BRSelectionInfoObject
-		End Get
-		Set
-			_BRSelectionInfoObject = Value
 		End Set
 	End Property
 
@@ -201,7 +192,7 @@ Partial Public Class frmPermissionsModifier
 	''' main form's data-available flag is cleared each time this window regains focus.
 	''' </summary>
 	Private Sub ApplyToolbarImages(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
-		Call SetToolBarButtonsImage(tbrTools, IconImages)
+		Call NtfsSecurityReports.ReportHelpers.SetToolBarButtonsImage(tbrTools, IconImages)
 		My.Forms.MainForm.SetDataAvailable(False)
 
 	End Sub
@@ -229,7 +220,7 @@ Partial Public Class frmPermissionsModifier
 		RightsGrid.Rows.Clear()
 L0:
 
-		LockWindowUpdate(0)
+		NtfsSecurityReports.ReportHelpers.LockWindowUpdate(0)
 		Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
 		Exit Sub

@@ -87,7 +87,7 @@ Partial Public Class frmPermissionsModifier
                 If blnIsRefresh = False Then
                     ' Get Report Details ID/PATH.
 
-                    If Me.IsReportStatusMissing(DCollection, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = Pelvera.Common.ADManager.BackEnd.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) = True Then
+                    If Me.IsReportStatusMissing(DCollection, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) = True Then
                         ' Call process factory method.
                         CollectSharesForServers(DCollection, False)
                     End If
@@ -118,7 +118,7 @@ Partial Public Class frmPermissionsModifier
                 If blnIsRefresh = False Then
                     ' Get Report Details ID/PATH.
 
-                    If Me.IsReportStatusMissing(DCollection, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = Pelvera.Common.ADManager.BackEnd.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) = True Then
+                    If Me.IsReportStatusMissing(DCollection, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) = True Then
                         ' Call process factory method.
                         CollectSharesForServers(DCollection, False)
                     End If
@@ -128,7 +128,7 @@ Partial Public Class frmPermissionsModifier
 
                 ' Loading runs whether or not collection ran, so stored share data is shown
                 ' without a new scan.
-                LoadSharesToTreeView(DCollection, ReferenceNode, IIf(ADConnectionManager.BackEndDatabase = Pelvera.Common.ADManager.BackEnd.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.GObj_DataHandler.GetTableResName("Enumerator"), True, ISProfile)
+                LoadSharesToTreeView(DCollection, ReferenceNode, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.GObj_DataHandler.GetTableResName("Enumerator"), True, ISProfile)
 
                 Cursor.Current = Cursors.Default
             End If
@@ -173,7 +173,7 @@ Partial Public Class frmPermissionsModifier
                 End If
                 ' The collection is reset only when there is at least one server to query.
                 colSharedFoldersInfo = New Collection
-                If ADConnectionManager.BackEndDatabase = Pelvera.Common.ADManager.BackEnd.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     myadoconn = CreateObject("ADODB.Connection")
                     If ReportHelpers.OpenConnection(myadoconn, pStr_DBName) = True Then
                         myadoDataReader = CreateObject("ADODB.Recordset")
@@ -186,7 +186,7 @@ Partial Public Class frmPermissionsModifier
                         End If
                         ReportHelpers.CloseConnection(myadoconn)
                     End If
-                ElseIf ADConnectionManager.BackEndDatabase = Pelvera.Common.ADManager.BackEnd.MSSQLServer Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     If ReportHelpers.OpenDBConnectionEx(myadoconn, pStr_DBName) Then
 
                         ' On SQL Server the table name carries the GetSQLTablesName and
@@ -266,7 +266,7 @@ Partial Public Class frmPermissionsModifier
         strServerLocalName = Mid(strReportName, InStr(strReportName, "-") + 1)
 
         If lCol_Servers.Count > 0 Then
-            If ADConnectionManager.BackEndDatabase = Pelvera.Common.ADManager.BackEnd.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' Access tables take no prefix, so the table part is cleared for that back end.
                 pstr_table = String.Empty
             End If
@@ -344,9 +344,9 @@ Partial Public Class frmPermissionsModifier
                 myColl_ComputerDomainNameandPasswordInfo.Add(DiskDrivesDomainNameandPasswordInfo)
             Next
 
-            If ADConnectionManager.BackEndDatabase = Pelvera.Common.ADManager.BackEnd.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = Pelvera.Common.ADManager.BackEnd.MSSQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
             myobjdtg.CollectFolderWithDictionary(myColl_ComputerDomainNameandPasswordInfo, pBln_IsRefresh)

@@ -196,7 +196,7 @@ Partial Public Class frmPermissionsModifier
             If accesstype = 0 Then
                 Call ApplyAdvancedRights(Permissions, isinherited)
             Else
-                Call denypermissions(Permissions, isinherited)
+                Call CollectandcheckDenypermissionsforAdvanced(Permissions, isinherited)
             End If
 
             Dim isImmediatedirectchecked As Boolean
@@ -473,6 +473,38 @@ Partial Public Class frmPermissionsModifier
         End If
         Return specialperm
 
+    End Function
+
+    ''' <summary>
+    ''' The rights whose state cell (column 3 allow, column 4 deny) is "Check": basic grid rows 0
+    ''' to 4, advanced grid rows 0 to 18, in the row order ApplyPrimaryRights/ApplyAdvancedRights fill.
+    ''' </summary>
+    Private Function tempComputeAllowedflag() As FileSystemRights
+        Return ComputeCheckedRights(PermissionsGrid, 3)
+    End Function
+
+    Private Function tempComputeDeniedflag() As FileSystemRights
+        Return ComputeCheckedRights(PermissionsGrid, 4)
+    End Function
+
+    Private Function ComputeAllowedflaginAdvance() As FileSystemRights
+        Return ComputeCheckedRights(RightsGrid, 3)
+    End Function
+
+    Private Function ComputeDeniedflaginAdvance() As FileSystemRights
+        Return ComputeCheckedRights(RightsGrid, 4)
+    End Function
+
+    Private Function ComputeCheckedRights(ByVal grid As DataGridView, ByVal stateColumn As Integer) As FileSystemRights
+        Dim rowRights() As FileSystemRights = {FileSystemRights.FullControl, FileSystemRights.Modify, FileSystemRights.ReadAndExecute, FileSystemRights.Read, FileSystemRights.Write, 0, _
+            FileSystemRights.ExecuteFile, FileSystemRights.ReadData, FileSystemRights.ReadAttributes, FileSystemRights.ReadExtendedAttributes, FileSystemRights.WriteData, FileSystemRights.AppendData, _
+            FileSystemRights.WriteAttributes, FileSystemRights.WriteExtendedAttributes, FileSystemRights.DeleteSubdirectoriesAndFiles, FileSystemRights.Delete, FileSystemRights.ReadPermissions, _
+            FileSystemRights.ChangePermissions, FileSystemRights.TakeOwnership}
+        Dim rights As FileSystemRights = 0
+        For intRow As Integer = 0 To Math.Min(grid.Rows.Count, rowRights.Length) - 1
+            If CStr(grid.Item(stateColumn, intRow).Value) = "Check" Then rights = rights Or rowRights(intRow)
+        Next
+        Return rights
     End Function
 
     ''' <summary>

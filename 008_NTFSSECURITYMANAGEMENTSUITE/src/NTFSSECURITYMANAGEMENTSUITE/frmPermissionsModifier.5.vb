@@ -215,10 +215,10 @@ ErrHandler:
         End Sub
 
         Private Sub ShowProcessingDialog()
-            mobjProcessingDialog = New NtfsSecurityReports.ProcessingDialog
+            mobjProcessingDialog = New NtfsSecurityReports.ProgressDialogController
             mobjProcessingDialog.DialogCaption = "Enumerating..."
             mobjProcessingDialog.DataCollectorObject = Me
-            mobjProcessingDialog.ProgressDialog = My.Forms.frmStatusDialog
+            mobjProcessingDialog.ProgressDialog = My.Forms.ProgressDialog
             mobjProcessingDialog.ShowDialog()
         End Sub
         ''' <summary>
@@ -252,7 +252,7 @@ ErrHandler:
                             ' Folder nodes are added only while the dialog exists and has not been
                             ' cancelled.
                             If Not mobjProcessingDialog Is Nothing Then
-                                If mobjProcessingDialog.CancelButtonclicked = False Then
+                                If NtfsSecurityReports.ReportHelpers.isReportCancelled = False Then
                                     objParentNode = _currentNode.Nodes.Add(strDirectory, objdirInfo.Name, "Folder", "Folder")
                                     ' Progress is reported before the count advances, and system
                                     ' folders are skipped without advancing it. With 5 folders of
@@ -308,7 +308,7 @@ ErrHandler:
                         ' Files are listed only while the dialog exists and has not been
                         ' cancelled.
                         If Not mobjProcessingDialog Is Nothing Then
-                            If mobjProcessingDialog.CancelButtonclicked = False Then
+                            If NtfsSecurityReports.ReportHelpers.isReportCancelled = False Then
                                 currentnode.Nodes.Add(strFile, File.Text, "File", "File")
                                 mobjProcessingDialog.SetProgress(lngFiles, strFiles.Length)
                                 lngFiles = lngFiles + 1

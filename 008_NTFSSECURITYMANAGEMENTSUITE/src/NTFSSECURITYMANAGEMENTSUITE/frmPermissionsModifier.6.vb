@@ -531,7 +531,7 @@ Partial Public Class frmPermissionsModifier
 
 
         lv_searchOption.OperationMode = True
-        lv_searchOption.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.AccessControl
+        lv_searchOption.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
 
         My.Forms.MainForm.msg.Text = "Loading available domains..."
         ' The two branches differ only in the third argument and in the image key passed for

@@ -105,6 +105,12 @@ Partial Friend Class MainForm
                 My.Forms.PowerExportForm.gTaskSettings = objSVTask
                 My.Forms.PowerExportForm.ShowDialog()
                 My.Forms.PowerExportForm = Nothing
+            Case "SecurityViewer"
+                Dim objSecurityViewer As New NTFSSECURITYMANAGEMENTSUITE.frmPermissionsModifier
+                Me.IsMdiContainer = True
+                objSecurityViewer.MdiParent = Me
+                AppConstants.IsLocationChanged = True
+                objSecurityViewer.Show()
             Case "AboutNTFSSecurityManagementSuite"
                 AboutNTFSSecurityManagementSuite()
             Case "Help"
