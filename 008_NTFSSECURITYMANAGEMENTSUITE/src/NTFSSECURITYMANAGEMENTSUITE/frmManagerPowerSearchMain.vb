@@ -263,7 +263,7 @@ Public Class frmManagerSearchMain
 
         ' IIf evaluates both branches, so DbName and SingleSQLDbName are both called whichever
         ' back end is active. Only the chosen result is passed on.
-        Me.GetSearchPermReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.BE_DATABASE.BE_DATABASE_MSACCESS, StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search")), strSearchName, blnHideIdenticalPermissions, blnIncludeFiles, blnExactPermissions)
+        Me.GetSearchPermReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search")), strSearchName, blnHideIdenticalPermissions, blnIncludeFiles, blnExactPermissions)
         ReportHelpers.GetManagerSavedShareFolderList(strSearchName, objShareFolderCollection)
         ReportHelpers.GetManagerSelectedAceList(strSearchName, strSelectedAceTypes)
         ReportHelpers.GetManagerSelectedBasicPermissions(strSearchName, strSelectedBasicPerm)
@@ -374,7 +374,7 @@ ErrPart:
 
         blnHideIdenticalPermissions = False
 
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.BE_DATABASE.BE_DATABASE_MSACCESS Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConn = CreateObject("ADODB.Connection")
             objRS = CreateObject("ADODB.Recordset")
             If ReportHelpers.OpenConnection(objConn, strDBFullPath) Then
@@ -393,7 +393,7 @@ ErrPart:
 
                 ReportHelpers.CloseConnection(objConn)
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.BE_DATABASE.BE_DATABASE_MSSQLSERVER Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.OpenDBConnectionEx(objConn, strDBFullPath) Then
                 If (mGlob.OpenRecordsetEx(objConn, objRS, "SELECT * FROM [ManagerPowerSearchtblFolderPermReportLevelOptions] WHERE [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID))) Then
                     If Not objRS.EOF Then
@@ -481,7 +481,7 @@ ExitPart:
                 ' The bracketed, prefixed name is used only for SQL Server; the Access branch
                 ' passes the bare table name.
                 strFullTableName = "[ManagerPowerSearch" & strTableName & "]"
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.BE_DATABASE.BE_DATABASE_MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.DeleteTableRows(strTableName, CurrentPath("ManagerPowerSearch.dat", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(SearchName))
                 Else
                     ' The SQL Server database name is built from NTFS_AUDITOR, a hyphen and this

@@ -253,7 +253,7 @@ Public Class frmManagerPowerSearchReports
             Dim blnServerLvel As Boolean
             Dim SqlQuery As String
             Dim returnCode As String = String.Empty
-            Dim objReports As New NTFSManagerAnalyser.Reports()
+            Dim objReports As New NTFSAuditorManager.Reports()
             Dim strInfo As String = String.Empty
             Dim strServerList As String = String.Empty
             Dim strGroupsList As String = String.Empty
@@ -641,14 +641,14 @@ ErrHandle:
 
     End Sub
     Private Sub Grd1_CellPainting(ByVal sender As Object, ByVal e As DataGridViewCellPaintingEventArgs) Handles Grd1.CellPainting
-        MergeSelectedRow(sender, 0, e)
+        App.GridViews.GridViewEnhancer.MergeSelectedRow(sender, 0, e)
         If (gblnSortColumn2 = True) Then
-            MergeSelectedRow(sender, 1, e)
+            App.GridViews.GridViewEnhancer.MergeSelectedRow(sender, 1, e)
         End If
         ' Search reports merge repeated values across the columns, not just the first one or two.
         If (mobjBRSelectionInfo.IsSearchReport = True) Then
             For i As Integer = 1 To Grd1.ColumnCount Step 1
-                MergeSelectedRow(sender, i, e)
+                App.GridViews.GridViewEnhancer.MergeSelectedRow(sender, i, e)
             Next
         End If
 
@@ -981,7 +981,7 @@ GetStatusErr:
         Dim strServerList As String = String.Empty
         Dim strGroupsList As String = String.Empty
 
-        Dim objReports As New NTFSManagerAnalyser.Reports()
+        Dim objReports As New NTFSAuditorManager.Reports()
         ' The list is cleared first, so each call yields exactly one query per non-empty folder in
         ' SharedFolderList. No duplicates build up across repeated exports.
         InputExportSettings.SQLQueryListExpEmail.Clear() 'Clear the List

@@ -32,8 +32,8 @@ Partial Public Class frmManagerPowerSearchWizard
             ' Deletes the task's old row before the connection opens, so each task name keeps at
             ' most one row. If the open or insert then fails, the task is left with no options
             ' row.
-            Call ZapSQLTable("[ManagerPowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & Quotes(strTaskName))
-            If OpenDBConnectionEx(dbs, strDBFullPath) Then
+            Call NtfsSecurityReports.ReportHelpers.ZapSQLTable("[ManagerPowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & Quotes(strTaskName))
+            If NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(dbs, strDBFullPath) Then
                 ' The 1=2 filter returns no rows. The recordset is opened only to get the table's
                 ' columns for AddNew.
                 If OpenRecordsetEx(dbs, rs, "SELECT * FROM [ManagerPowerSearchtblFolderPermReportLevelOptions] WHERE 1=2") Then
@@ -47,16 +47,16 @@ Partial Public Class frmManagerPowerSearchWizard
                     rs("Include Files").Value = strIncludeFiles
                     rs("Show Exact Permissions").Value = strExactPermissions
                     rs.Update()
-                    Call CloseRecordsetEx(rs)
+                    Call NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(rs)
                 End If
-                Call CloseDBConnectionEx(dbs)
+                Call NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(dbs)
             End If
         End If
 ' Reached both on normal completion and after the error handler resumes, so cleanup runs on every
 ' path.
 L0:
-        If rs Is Nothing = False Then Call CloseRecordsetEx(rs)
-        If dbs Is Nothing = False Then Call CloseDBConnectionEx(dbs)
+        If rs Is Nothing = False Then Call NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(rs)
+        If dbs Is Nothing = False Then Call NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(dbs)
         Exit Sub
 L1:
         Call WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "SaveFolderPermBuiltinReportLevelOptionsSQLForSearch")
@@ -157,19 +157,19 @@ L1:
         Dim blnOpenDB As Boolean = False
         Dim blnOpenRS As Boolean = False
 
-        If BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = 0 Then
             Call DeleteTableRows("tblAccountsList", strDBName, "[TaskName] = " & Quotes(strTaskName))
             objDBX = CreateObject("ADODB.Connection")
-            blnOpenDB = OpenConnection(objDBX, strDBName)
+            blnOpenDB = NtfsSecurityReports.ReportHelpers.OpenConnection(objDBX, strDBName)
         Else
-            Call ZapSQLTable("[ManagerPowerSearchtblAccountsList]", strDBName, "[TaskName] = " & Quotes(strTaskName))
-            blnOpenDB = OpenDBConnectionEx(objDBX, strDBName)
+            Call NtfsSecurityReports.ReportHelpers.ZapSQLTable("[ManagerPowerSearchtblAccountsList]", strDBName, "[TaskName] = " & Quotes(strTaskName))
+            blnOpenDB = NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(objDBX, strDBName)
         End If
 
         If blnOpenDB = True Then
-            If BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = 0 Then
                 objRs = CreateObject("ADODB.Recordset")
-                blnOpenRS = OpenRecordSet(objRs, "Select * from [tblAccountsList] where 1=2", objDBX, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
+                blnOpenRS = NtfsSecurityReports.ReportHelpers.OpenRecordSet(objRs, "Select * from [tblAccountsList] where 1=2", objDBX, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
             Else
                 blnOpenRS = OpenRecordsetEx(objDBX, objRs, "Select * from [ManagerPowerSearchtblAccountsList] where 1=2")
             End If
@@ -193,30 +193,30 @@ L1:
                     objRs("ReportID").Value = strReportID
                     objRs.Update()
                 Next
-                If BackEndDatabase = 0 Then
-                    CloseRecordset(objRs, True)
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    NtfsSecurityReports.ReportHelpers.CloseRecordset(objRs, True)
                 Else
-                    CloseRecordsetEx(objRs)
+                    NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(objRs)
                 End If
             End If
-            If BackEndDatabase = 0 Then
-                CloseConnection(objDBX)
+            If ADConnectionManager.BackEndDatabase = 0 Then
+                NtfsSecurityReports.ReportHelpers.CloseConnection(objDBX)
             Else
-                CloseDBConnectionEx(objDBX)
+                NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(objDBX)
             End If
 
         End If
         ' Runs whether or not the connection or recordset opened, so the Close helpers are also
         ' called when nothing was opened.
-        If BackEndDatabase = 0 Then
-            CloseRecordset(objRs, True)
+        If ADConnectionManager.BackEndDatabase = 0 Then
+            NtfsSecurityReports.ReportHelpers.CloseRecordset(objRs, True)
         Else
-            CloseRecordsetEx(objRs)
+            NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(objRs)
         End If
-        If BackEndDatabase = 0 Then
-            CloseConnection(objDBX)
+        If ADConnectionManager.BackEndDatabase = 0 Then
+            NtfsSecurityReports.ReportHelpers.CloseConnection(objDBX)
         Else
-            CloseDBConnectionEx(objDBX)
+            NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(objDBX)
         End If
     End Sub
     Sub SaveAccountsListSQLSearch(ByRef objListView As DataGridView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strHostName As String, ByVal strDBName As String)
@@ -237,8 +237,8 @@ L1:
         Try
             ' Deletes the task's rows before the connection opens. A failed open leaves the task
             ' with no accounts.
-            Call ZapSQLTable("[ManagerPowerSearchtblAccountsList]", strDBName, "[TaskName] = " & Quotes(strTaskName))
-            If OpenDBConnectionEx(dbs, strDBName) = True Then
+            Call NtfsSecurityReports.ReportHelpers.ZapSQLTable("[ManagerPowerSearchtblAccountsList]", strDBName, "[TaskName] = " & Quotes(strTaskName))
+            If NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(dbs, strDBName) = True Then
                 If OpenRecordsetEx(dbs, rs, "Select * from [ManagerPowerSearchtblAccountsList] where 1=2") = True Then
                     For intCnt = 0 To objListView.Rows.Count - 1
                         ' Skips the prompt row. The text must match the grid's placeholder
@@ -259,14 +259,14 @@ L1:
                         rs("ReportID").Value = strReportID
                         rs.Update()
                     Next
-                    Call CloseRecordsetEx(rs)
+                    Call NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(rs)
                 End If
-                Call CloseDBConnectionEx(dbs)
+                Call NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(dbs)
             End If
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "SaveAccountsListSQLSearch")
-            Call CloseRecordsetEx(rs)
-            Call CloseDBConnectionEx(dbs)
+            Call NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(rs)
+            Call NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(dbs)
             ' Exit Sub inside Catch still runs the Finally block.
             Exit Sub
         Finally
@@ -296,8 +296,8 @@ L1:
         Dim dbs As Object = Nothing
         Dim rs As Object = Nothing
         Dim intCnt As Short
-        Call ZapSQLTable("[ManagerPowerSearchtblAccountsList]", strDBName, "[TaskName] = " & Quotes(strTaskName))
-        If OpenDBConnectionEx(dbs, strDBName) = True Then
+        Call NtfsSecurityReports.ReportHelpers.ZapSQLTable("[ManagerPowerSearchtblAccountsList]", strDBName, "[TaskName] = " & Quotes(strTaskName))
+        If NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(dbs, strDBName) = True Then
             If OpenRecordsetEx(dbs, rs, "Select * from [ManagerPowerSearchtblAccountsList] where 1=2") = True Then
                 For intCnt = 0 To objListView.Rows.Count - 1
                     rs.AddNew()
@@ -318,9 +318,9 @@ L1:
                     rs("ReportID").Value = strReportID
                     rs.Update()
                 Next
-                Call CloseRecordsetEx(rs)
+                Call NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(rs)
             End If
-            Call CloseDBConnectionEx(dbs)
+            Call NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(dbs)
         End If
         rs = Nothing
     End Sub
@@ -341,23 +341,23 @@ L1:
         Try
             ' A BackEndDatabase value other than 0 or 1 opens nothing, so the method writes
             ' nothing.
-            If BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = 0 Then
                 dbs = CreateObject("ADODB.Connection")
-                blnOpenDB = OpenConnection(dbs, StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"))
-            ElseIf BackEndDatabase = 1 Then
-                blnOpenDB = OpenDBConnectionEx(dbs, StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"))
+                blnOpenDB = NtfsSecurityReports.ReportHelpers.OpenConnection(dbs, StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"))
+            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                blnOpenDB = NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(dbs, StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"))
             End If
 
             If blnOpenDB = True Then
 
                 ' The report name stored is always the task name.
                 strReportName = strTaskName
-                If BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
                     ' Option 128 is ADO's adExecuteNoRecords, so the DELETE returns no recordset.
                     dbs.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strEnumType), , CShort(128))
                     rs = CreateObject("ADODB.Recordset")
-                    blnOpenRS = OpenRecordSet(rs, "Select * from tblHostsListForObjectEnum where 1=2", dbs, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
-                ElseIf BackEndDatabase = 1 Then
+                    blnOpenRS = NtfsSecurityReports.ReportHelpers.OpenRecordSet(rs, "Select * from tblHostsListForObjectEnum where 1=2", dbs, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
+                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                     dbs.Execute("Delete from [ManagerPowerSearchtblHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strEnumType), , CShort(128))
                     blnOpenRS = OpenRecordsetEx(dbs, rs, "Select * from [ManagerPowerSearchtblHostsListForObjectEnum] where 1=2")
                 End If
@@ -378,17 +378,17 @@ L1:
                         rs("ProfileName") = strProfileName
                         rs.Update()
                     Next
-                    If BackEndDatabase = 0 Then
-                        CloseRecordset(rs, True)
+                    If ADConnectionManager.BackEndDatabase = 0 Then
+                        NtfsSecurityReports.ReportHelpers.CloseRecordset(rs, True)
                     Else
-                        CloseRecordsetEx(rs)
+                        NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(rs)
                     End If
                 End If
 
-                If BackEndDatabase = 0 Then
-                    CloseConnection(dbs)
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    NtfsSecurityReports.ReportHelpers.CloseConnection(dbs)
                 Else
-                    CloseDBConnectionEx(dbs)
+                    NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(dbs)
                 End If
             End If
         Catch ex As Exception

@@ -37,7 +37,7 @@ Partial Public Class frmManagerPowerSearchWizard
                         ' IIf is an ordinary function, so DbName and SingleSQLDbName are both
                         ' called whatever the backend; only the result is chosen by
                         ' BackEndDatabase.
-                        BuildAceTypeFilter(strDCQuery, SummaryGrid, MachineName, CStr(IIf(ADConnectionManager.BackEndDatabase = ObjDataBaseType.AccessDB, Gobj_Manager_DataHandler.DbName("Enumerator"), Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator"))), IsUser, IsLocalGroup, isGlobalGroup)
+                        BuildAceTypeFilter(strDCQuery, SummaryGrid, MachineName, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, Gobj_Manager_DataHandler.DbName("Enumerator"), Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator"))), IsUser, IsLocalGroup, isGlobalGroup)
                     End If
                 ElseIf pair = 1 Then
                     Dim ProfileName As String = String.Empty
@@ -48,7 +48,7 @@ Partial Public Class frmManagerPowerSearchWizard
                     If ProfileName <> "--Select a Profile--" Then
                         GetComputerListView(ProfileName, lstComputers)
                         Dim lstGlobalList As New List(Of String)
-                        FindServersWithoutStatus(lstComputers, "Reports-Enumeration-UserGroups", CStr(IIf(ADConnectionManager.BackEndDatabase = ObjDataBaseType.AccessDB, Gobj_Manager_DataHandler.DbName("Enumerator"), Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator"))), lstGlobalList, Gobj_Manager_DataHandler.GetTableResName("Enumerator"))
+                        FindServersWithoutStatus(lstComputers, "Reports-Enumeration-UserGroups", CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, Gobj_Manager_DataHandler.DbName("Enumerator"), Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator"))), lstGlobalList, Gobj_Manager_DataHandler.GetTableResName("Enumerator"))
                         ' The enumerator database is prepared only when at least one server
                         ' without a status is found; an empty result leaves it untouched.
                         If lstGlobalList.Count > 0 Then
@@ -61,9 +61,9 @@ Partial Public Class frmManagerPowerSearchWizard
                 ' lstComputers filled by GetComputerListView, which stays empty when the
                 ' placeholder was chosen.
                 If pair = 0 Then
-                    BuildAceTypeFilter(strDCQuery, SummaryGrid, MachineName, CStr(IIf(ADConnectionManager.BackEndDatabase = ObjDataBaseType.AccessDB, Gobj_Manager_DataHandler.DbName("Enumerator"), Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator"))), IsUser, IsLocalGroup, isGlobalGroup)
+                    BuildAceTypeFilter(strDCQuery, SummaryGrid, MachineName, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, Gobj_Manager_DataHandler.DbName("Enumerator"), Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator"))), IsUser, IsLocalGroup, isGlobalGroup)
                 ElseIf pair = 1 Then
-                    BuildAccountTypeFilter(SummaryGrid, lstComputers, CStr(IIf(ADConnectionManager.BackEndDatabase = ObjDataBaseType.AccessDB, Gobj_Manager_DataHandler.DbName("Enumerator"), Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator"))), IsUser, IsLocalGroup, isGlobalGroup)
+                    BuildAccountTypeFilter(SummaryGrid, lstComputers, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, Gobj_Manager_DataHandler.DbName("Enumerator"), Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator"))), IsUser, IsLocalGroup, isGlobalGroup)
                 End If
             Next pair
         Catch ex As Exception
@@ -77,7 +77,7 @@ Partial Public Class frmManagerPowerSearchWizard
     ''' </summary>
     Private Sub PrepareEnumerationTables(MachineName As String)
         Dim Index As Short = 0
-        Dim objScript As NTFSManagerAnalyser.Enumerator
+        Dim objScript As NTFSChangeAuditorAnalyser.Enumerator
         Dim strFileStores() As String
 
         Dim strGroups As String
@@ -88,7 +88,7 @@ Partial Public Class frmManagerPowerSearchWizard
             Gobj_Manager_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
 
 
-            objScript = New NTFSManagerAnalyser.Enumerator
+            objScript = New NTFSChangeAuditorAnalyser.Enumerator
 
             objScript.GObj_DataHandler = Gobj_Manager_DataHandler
 
@@ -105,10 +105,10 @@ Partial Public Class frmManagerPowerSearchWizard
             strFileStores(Index) = strGroups
 
             ' Backends other than AccessDB and SQLSERVER get no check.
-            If ADConnectionManager.BackEndDatabase = ObjDataBaseType.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Gobj_Manager_DataHandler.CheckDb("Enumerator")
 
-            ElseIf ADConnectionManager.BackEndDatabase = ObjDataBaseType.SQLSERVER Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 Gobj_Manager_DataHandler.CheckSQLDBTables("Enumerator")
 
             End If
@@ -363,18 +363,18 @@ Partial Public Class frmManagerPowerSearchWizard
 
         blnSuccess = False
 
-        If ADConnectionManager.BackEndDatabase = ObjDataBaseType.AccessDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             'Code to dynamically create the object of type Object and Set it to ADODB.Connection
             cnADOXConnection = CreateObject("ADODB.Connection")
 
             'open connection 
-            blnSuccess = OpenConnection(cnADOXConnection, strAppPath)
+            blnSuccess = NtfsSecurityReports.ReportHelpers.OpenConnection(cnADOXConnection, strAppPath)
 
-        ElseIf ADConnectionManager.BackEndDatabase = ObjDataBaseType.SQLSERVER Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             'open connection 
-            blnSuccess = OpenDBConnectionEx(cnADOXConnection, strAppPath)
+            blnSuccess = NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(cnADOXConnection, strAppPath)
 
         End If
 
@@ -382,14 +382,14 @@ Partial Public Class frmManagerPowerSearchWizard
         'from tblAccountsList table
         If blnSuccess = True Then
 
-            If ADConnectionManager.BackEndDatabase = ObjDataBaseType.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 'Code to dynamically create the object of type Object and Set it to ADODB.Recordset
                 rsRecordset = CreateObject("ADODB.Recordset")
 
-                blnRecResult = OpenRecordSet(rsRecordset, "Select * from [tblAccountsList] where [TaskName] = " & Quotes(strTaskName), cnADOXConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
+                blnRecResult = NtfsSecurityReports.ReportHelpers.OpenRecordSet(rsRecordset, "Select * from [tblAccountsList] where [TaskName] = " & Quotes(strTaskName), cnADOXConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
 
-            ElseIf ADConnectionManager.BackEndDatabase = ObjDataBaseType.SQLSERVER Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 'open recordset
                 blnRecResult = OpenRecordsetEx(cnADOXConnection, rsRecordset, "Select * from [ManagerPowerSearchtblAccountsList] where [TaskName] = " & Quotes(strTaskName))
@@ -418,28 +418,28 @@ Partial Public Class frmManagerPowerSearchWizard
                 Loop
 
                 'close recordset
-                If ADConnectionManager.BackEndDatabase = ObjDataBaseType.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     ' The recordset is closed only when it opened; the connection below is closed
                     ' whenever it opened.
-                    CloseRecordset(rsRecordset, True)
+                    NtfsSecurityReports.ReportHelpers.CloseRecordset(rsRecordset, True)
 
                 Else
 
-                    CloseRecordsetEx(rsRecordset)
+                    NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(rsRecordset)
 
                 End If
 
             End If
 
             'close connection
-            If ADConnectionManager.BackEndDatabase = ObjDataBaseType.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
-                CloseConnection(cnADOXConnection)
+                NtfsSecurityReports.ReportHelpers.CloseConnection(cnADOXConnection)
 
             Else
 
-                CloseDBConnectionEx(cnADOXConnection)
+                NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(cnADOXConnection)
 
             End If
 

@@ -180,7 +180,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
     Private Sub CollectAllUserAndGroupAccounts(ByVal strEnumName As String, ByVal strDomain As String)
 
-        Dim objEnumrator As Enumerator
+        Dim objEnumrator As NTFSChangeAuditorAnalyser.Enumerator
         Dim mstrPassword As String
         Dim mstrUserName As String
         Try
@@ -190,7 +190,7 @@ Partial Public Class frmManagerPowerSearchWizard
             StartupModule.Gobj_Manager_DataHandler.GStr_Resource = "Reports"
             StartupModule.Gobj_Manager_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
 
-            objEnumrator = New Enumerator
+            objEnumrator = New NTFSChangeAuditorAnalyser.Enumerator
             objEnumrator.GObj_DataHandler = StartupModule.Gobj_Manager_DataHandler
             objEnumrator.ConnectionMGRObject = NTFSSecurityManagementSuiteCommon.mVariables.gobjConnectionMGR
             ' The enumerator receives this form's window handle as a 32-bit integer.

@@ -337,7 +337,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
     End Sub
 
-    Private Sub AddTypedAccount(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles cmdAddAccountName.Click
+    Private Sub AddTypedAccount(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles RemoveSelectedButton.Click
         Dim bolValidAccount As Boolean
         Dim strAccountName As String
         Dim strPSFAccountName As String = String.Empty
@@ -392,7 +392,7 @@ Partial Public Class frmManagerPowerSearchWizard
         End Try
     End Sub
 
-    Private Sub ShowAccountsTip(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles cmdEnterAccountName.Click
+    Private Sub ShowAccountsTip(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles AddAccountButton.Click
         ShowBalloonTip("Enter user or group account names for which you" & vbCrLf & "would like to view permissions on files/folders. " & vbCrLf & vbCrLf & "Example. " & vbCrLf & "For Builtin account, BUILTIN\Administrators" & vbCrLf & "For domain account, <Domain Name>\<account Name>" & vbCrLf & "For Local account, <Server Name>\<Account name>", AccountSearchTextBox, "Specify User/Group Accounts", ToolTipIcon.Info)
     End Sub
 

@@ -568,11 +568,11 @@ Partial Public Class frmManagerPowerSearchWizard
     ''' </summary>
     ''' <param name="sender">The source of the event.</param>
     ''' <param name="e">The <see cref="EventArgs"/> instance containing the event data.</param>
-    Private Sub ShowSourceProfileTip(sender As Object, e As EventArgs) Handles SldLTopt.Click
+    Private Sub ShowSourceProfileTip(sender As Object, e As EventArgs) Handles ValidateButton.Click
         NtfsSecurityReports.ReportHelpers.ShowTipForUserProfile(ToolTipNotes, DomainComboBox, DomainComboBox)
     End Sub
 
-    Private Sub ShowTargetProfileTip(sender As Object, e As EventArgs) Handles SldPoption.Click
+    Private Sub ShowTargetProfileTip(sender As Object, e As EventArgs) Handles ExportButton.Click
         NtfsSecurityReports.ReportHelpers.ShowTipForUserProfile(ToolTipNotes, DomainComboBox, ReportTypeComboBox)
     End Sub
 

@@ -255,7 +255,7 @@ NEXTTSHARE:
     ''' Opens the pattern dialog filled with the current start and end lists. When it closes, both
     ''' lists are replaced with the dialog's lists.
     ''' </summary>
-    Private Sub OnSearchPatternClick(sender As Object, e As EventArgs) Handles cmdSearchPattern.Click
+    Private Sub OnSearchPatternClick(sender As Object, e As EventArgs) Handles ImportButton.Click
         Dim objEO As frmFolderSearchPattern = Nothing
         Dim TempString As String
         Dim TempString1 As String

@@ -87,11 +87,11 @@ Partial Public Class frmManagerPowerSearchWizard
         ' "Enumeration-Shares". With no "-", InStr returns 0 and the whole string is kept.
         ReadReportName = Mid(sObjectEnumType, InStr(sObjectEnumType, "-") + 1)
         'open the connection
-        If ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.AccessDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             'open the connection
             objADOConnection = CreateObject("ADODB.Connection")
             bResult = ReportHelpers.OpenConnection(objADOConnection, StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"))
-        ElseIf ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.SQLDB Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             'open the connection
             bResult = ReportHelpers.OpenDBConnectionEx(objADOConnection, StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"))
             ' ResObject prefixes every table name for the SQL back end. It stays empty for Access,
@@ -100,11 +100,11 @@ Partial Public Class frmManagerPowerSearchWizard
         End If
 
         If bResult Then
-            If ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objADORecordset = CreateObject("ADODB.Recordset")
                 'open the recorset to read the host list
                 bStatus = ReportHelpers.OpenRecordSet(objADORecordset, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sEnumTaskName) & " And [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sObjectEnumType), objADOConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.SQLDB Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 bStatus = mGlob.OpenRecordsetEx(objADOConnection, objADORecordset, "Select * from [" & ResObject & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sEnumTaskName) & " And [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sObjectEnumType))
             End If
             If bStatus Then
@@ -130,13 +130,13 @@ Partial Public Class frmManagerPowerSearchWizard
                     End If
                 End While
                 ' Each back end closes with the helper that matches how its recordset was opened.
-                If ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(objADORecordset)
                 Else
                     ReportHelpers.CloseRecordsetEx(objADORecordset)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(objADOConnection)
             Else
                 ReportHelpers.CloseDBConnectionEx(objADOConnection)
@@ -177,7 +177,7 @@ Partial Public Class frmManagerPowerSearchWizard
     ''' <param name="sSelectedSharedFolders"></param>
     ''' <remarks></remarks>
     Private Sub CollectSharesForHosts(sSelectedSharedFolders As List(Of String))
-        Dim Obj_Enumerator As NTFSManagerAnalyser.Enumerator
+        Dim Obj_Enumerator As NTFSChangeAuditorAnalyser.Enumerator
         Dim ObjFileInfoCollForDict As List(Of DomainUserNameandPasswordInfo)
         Dim ThisFolderinfo() As String = Nothing
         ObjFileInfoCollForDict = New List(Of DomainUserNameandPasswordInfo)()
@@ -185,7 +185,7 @@ Partial Public Class frmManagerPowerSearchWizard
         ' this method returns.
         StartupModule.Gobj_Manager_DataHandler.GStr_Resource = "Reports"
         StartupModule.Gobj_Manager_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
-        Obj_Enumerator = New NTFSManagerAnalyser.Enumerator
+        Obj_Enumerator = New NTFSChangeAuditorAnalyser.Enumerator
         Obj_Enumerator.GObj_DataHandler = StartupModule.Gobj_Manager_DataHandler
         If Not sSelectedSharedFolders Is Nothing Then
             ' With an empty list the array stays Nothing and the loop does not run, but
@@ -219,9 +219,9 @@ Partial Public Class frmManagerPowerSearchWizard
             Next
             ' The Enumerator tables are checked for the current back end before enumeration
             ' starts.
-            If ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 StartupModule.Gobj_Manager_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.SQLDB Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StartupModule.Gobj_Manager_DataHandler.CheckSQLDBTables("Enumerator")
             End If
             Obj_Enumerator.CollectFolderWithDictionary(ObjFileInfoCollForDict, False)
@@ -236,7 +236,7 @@ Partial Public Class frmManagerPowerSearchWizard
     ''' <param name="sEnumTaskName"></param>
     ''' <remarks></remarks>
     Private Sub LoadHostCredentials(ByRef sEnumTaskName As String)
-        Dim Obj_Enumerator As NTFSManagerAnalyser.Enumerator
+        Dim Obj_Enumerator As NTFSChangeAuditorAnalyser.Enumerator
         Dim sHostNames() As String = Nothing
         Dim objADOConnection As Object = Nothing
         Dim objADORecordset As Object = Nothing
@@ -248,25 +248,25 @@ Partial Public Class frmManagerPowerSearchWizard
         Dim bStatus As Boolean = False
         Dim bResult As Boolean = False
         Dim ResObject As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.AccessDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objADOConnection = CreateObject("ADODB.Connection")
             bResult = ReportHelpers.OpenConnection(objADOConnection, StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"))
-        ElseIf ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.SQLDB Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             bResult = ReportHelpers.OpenDBConnectionEx(objADOConnection, StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"))
             ResObject = StartupModule.Gobj_Manager_DataHandler.GetTableResName("Manager Power Search")
         End If
 
-        Obj_Enumerator = New NTFSManagerAnalyser.Enumerator()
+        Obj_Enumerator = New NTFSChangeAuditorAnalyser.Enumerator()
 
         If bResult Then
             'open the recordset
-            If ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objADORecordset = CreateObject("ADODB.Recordset")
                 ' A client-side cursor is needed so that RecordCount below holds the real row
                 ' count, since the array of host names is sized from it.
                 objADORecordset.CursorLocation = 3 'Client Side cursor
                 bStatus = ReportHelpers.OpenRecordSet(objADORecordset, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sEnumTaskName) & " And [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("Reports-Enumeration-Shares"), objADOConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.SQLDB Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 bStatus = ReportHelpers.OpenRecordsetEx_WithLocation(objADOConnection, objADORecordset, "Select * from [" & ResObject & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sEnumTaskName) & " And [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("Reports-Enumeration-Shares"), ReportHelpers.CursorLocationEnum.adUseClient)
             End If
             If bStatus Then
@@ -276,9 +276,9 @@ Partial Public Class frmManagerPowerSearchWizard
                     StartupModule.Gobj_Manager_DataHandler.GStr_Resource = "Reports"
                     StartupModule.Gobj_Manager_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
                     Obj_Enumerator.GObj_DataHandler = StartupModule.Gobj_Manager_DataHandler
-                    If ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.AccessDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         StartupModule.Gobj_Manager_DataHandler.CheckDb("Enumerator")
-                    ElseIf ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.SQLDB Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         StartupModule.Gobj_Manager_DataHandler.CheckSQLDBTables("Enumerator")
                     End If
 
@@ -311,13 +311,13 @@ Partial Public Class frmManagerPowerSearchWizard
                     ObjFileInfoCollForDict.Add(objinfo)
                     objADORecordset.MoveNext()
                 End While
-                If ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(objADORecordset)
                 Else
                     ReportHelpers.CloseRecordsetEx(objADORecordset)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(objADOConnection)
             Else
                 ReportHelpers.CloseDBConnectionEx(objADOConnection)
@@ -407,11 +407,11 @@ Partial Public Class frmManagerPowerSearchWizard
         ' If none of the three scope buttons is checked, InheritanceMode keeps whatever value it
         ' already had.
         If ScopeDefaultRadioButton.Checked Then
-            _reportSelection.InheritanceMode = TypeofInheritanceMode.Both
+            _reportSelection.InheritanceMode = 0
         ElseIf ScopeCustomRadioButton.Checked Then
-            _reportSelection.InheritanceMode = TypeofInheritanceMode.ThisFolderOnly
+            _reportSelection.InheritanceMode = 1
         ElseIf ScopeNoneRadioButton.Checked Then
-            _reportSelection.InheritanceMode = TypeofInheritanceMode.SubfolderAndFilesOnly
+            _reportSelection.InheritanceMode = 2
         End If
         _reportSelection.SearchStartStringlist = SearchStartStringlist
         _reportSelection.SearchEndStringlist = SearchEndStringlist
@@ -459,19 +459,19 @@ Err_Renamed:
         ' empty, no query runs.
         If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(SelectedHostName) Then
             'open the connection
-            If ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objADOConnection = CreateObject("ADODB.Connection")
                 bResult = ReportHelpers.OpenConnection(objADOConnection, tmpDBName)
-            ElseIf ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.SQLDB Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 bResult = ReportHelpers.OpenDBConnectionEx(objADOConnection, tmpDBName)
             End If
 
             If bResult Then
                 'open the recordset
-                If ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objADORecordset = CreateObject("ADODB.Recordset")
                     bStatus = ReportHelpers.OpenRecordSet(objADORecordset, "Select * from [tblShares] where [ServerName] in " & SelectedHostName, objADOConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.SQLDB Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     bStatus = mGlob.OpenRecordsetEx(objADOConnection, objADORecordset, "Select * from [" & ResObject & "tblShares] where [ServerName] in " & SelectedHostName)
                 End If
 
@@ -480,13 +480,13 @@ Err_Renamed:
                         AddSharedFolderRow(ResultsGrid, objADORecordset("Share Path").Value, FileColl, objADORecordset("DomainName").value)
                         objADORecordset.MoveNext()
                     End While
-                    If ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.AccessDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(objADORecordset)
                     Else
                         ReportHelpers.CloseRecordsetEx(objADORecordset)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objADOConnection)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objADOConnection)

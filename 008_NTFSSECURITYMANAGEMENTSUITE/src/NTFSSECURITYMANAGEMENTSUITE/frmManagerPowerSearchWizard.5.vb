@@ -87,24 +87,9 @@ Partial Public Class frmManagerPowerSearchWizard
                     If lsvGen.InvokeRequired Then
                         gridTarget = lsvGen
                         strRowName = strItemName
-                        ' VB lambdas cannot use ByRef parameters, so the grid and the name are
-                        ' copied into locals first. strItemDomain is ByVal and can be used
-                        ' directly. The rows are added on the thread that owns the grid.
-                        lsvGen.Invoke(New MethodInvoker(Sub()
-                                                            iR = gridTarget.Rows.Add()
-                                                            gridTarget.Rows(iR).Cells(0).Value = strRowName
-                                                            gridTarget.Rows(iR).Cells(1).Value = bTraverseFolder
-                                                            gridTarget.Rows(iR).Cells(2).Value = "All"
-                                                            gridTarget.Rows(iR).Cells(3).Value = "Edit..."
-                                                            gridTarget.Rows(iR).Cells(4).Value = "Remove"
-                                                            ' Modify text style for "Edit..." and "Remove"
-                                                            gridTarget.Rows(iR).Cells(3).Style.ForeColor = System.Drawing.Color.Blue
-                                                            gridTarget.Rows(iR).Cells(3).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
-                                                            gridTarget.Rows(iR).Cells(4).Style.ForeColor = System.Drawing.Color.Blue
-                                                            gridTarget.Rows(iR).Cells(4).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
-
-                                                            gridTarget.Rows(iR).Tag = strItemDomain
-                                                        End Sub))
+                        ' The grid and the name are copied into locals and handed to
+                        ' AddSharedFolderGridRow, which adds the row on the thread that owns the grid.
+                        lsvGen.Invoke(New Action(Of System.Windows.Forms.DataGridView, String, Boolean, String)(AddressOf AddSharedFolderGridRow), gridTarget, strRowName, bTraverseFolder, strItemDomain)
                     Else
                         iR = lsvGen.Rows.Add()
                         lsvGen.Rows(iR).Cells(0).Value = strItemName
@@ -125,6 +110,26 @@ Partial Public Class frmManagerPowerSearchWizard
             End If
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' Adds one shared folder row to the grid; run on the grid's own thread through Invoke.
+    ''' </summary>
+    Private Sub AddSharedFolderGridRow(ByVal gridTarget As System.Windows.Forms.DataGridView, ByVal strRowName As String, ByVal bTraverseFolder As Boolean, ByVal strItemDomain As String)
+        Dim iR As Integer
+        iR = gridTarget.Rows.Add()
+        gridTarget.Rows(iR).Cells(0).Value = strRowName
+        gridTarget.Rows(iR).Cells(1).Value = bTraverseFolder
+        gridTarget.Rows(iR).Cells(2).Value = "All"
+        gridTarget.Rows(iR).Cells(3).Value = "Edit..."
+        gridTarget.Rows(iR).Cells(4).Value = "Remove"
+        ' Modify text style for "Edit..." and "Remove"
+        gridTarget.Rows(iR).Cells(3).Style.ForeColor = System.Drawing.Color.Blue
+        gridTarget.Rows(iR).Cells(3).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
+        gridTarget.Rows(iR).Cells(4).Style.ForeColor = System.Drawing.Color.Blue
+        gridTarget.Rows(iR).Cells(4).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
+
+        gridTarget.Rows(iR).Tag = strItemDomain
     End Sub
 
     Private Sub EnableCancelIfRows()

@@ -39,7 +39,7 @@ Partial Public Class frmManagerPowerSearchWizard
             ' Drops the trailing comma and wraps the list in parentheses for the IN clause. Two
             ' hosts give "(x,y)", where x and y are the quoted names.
             strcomputers = "(" + Microsoft.VisualBasic.Left(strcomputers, Len(strcomputers) - 1) + ")"
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 globalcatalog_conn = CreateObject("ADODB.Connection")
                 If ReportHelpers.OpenConnection(globalcatalog_conn, m_DBName) Then
                     RecordsetADO = CreateObject("ADODB.Recordset")
@@ -53,7 +53,7 @@ Partial Public Class frmManagerPowerSearchWizard
                     End If
                     ReportHelpers.CloseConnection(globalcatalog_conn)
                 End If
-            ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.sqlServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If ReportHelpers.OpenDBConnectionEx(globalcatalog_conn, m_DBName) Then
                     ' sDatabaseName is joined directly to tblShares inside one bracket, so it must
                     ' already carry any separator it needs.
@@ -72,7 +72,7 @@ Partial Public Class frmManagerPowerSearchWizard
         ' Leaves the first share selected after loading.
         If ResultsGrid.Rows.Count > 0 Then ResultsGrid.Rows(0).Selected = True
     End Sub
-    Private Sub OnEnterpriseSelectClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdEnterprise.Click
+    Private Sub OnEnterpriseSelectClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles AddServer.Click
         On Error Resume Next
         Dim m_DefSelection As Boolean
         Dim selResult As DialogResult = Windows.Forms.DialogResult.None
@@ -86,14 +86,14 @@ Partial Public Class frmManagerPowerSearchWizard
         _searchInfo.EnableApplyToOption = False
         _searchInfo.OperationMode = True
         _searchInfo.ReportName = _reportSelection.ReportKey
-        _searchInfo.HostSelectionDescriptionType = PowerExportActionEnum.SpecificShareFolder
+        _searchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
 
         ' These report keys search server objects. Every other key searches AD users.
         If _reportSelection.ReportKey = "Report213" Or _reportSelection.ReportKey = "Report222" Or _reportSelection.ReportKey = "Report211" _
                 Or _reportSelection.ReportKey = "Report213" Or _reportSelection.ReportKey = "Report214" Then
-            _searchInfo.EnumObjectType = ObjectType.otServerObject
+            _searchInfo.EnumObjectType = CStr(1)
         Else
-            _searchInfo.EnumObjectType = ObjectType.otAD_User
+            _searchInfo.EnumObjectType = CStr(2)
         End If
 
         'Load the main frmenterprise form
@@ -108,9 +108,9 @@ Partial Public Class frmManagerPowerSearchWizard
         m_DefSelection = False
         ' Shares are selected by default only when none have been collected yet.
         If _sharedFolderCollection.Count = 0 Then : m_DefSelection = True : Else : m_DefSelection = False : End If
-        ' IIf evaluates both branches, so tvwEnterprise and ler are both read. A SelectedIndex of
-        ' 0 on leh picks the tree; any other index picks ler.
-        CollectSelectedShares(CType(IIf(frmEnterpriseWithShares.leh.SelectedIndex = 0, frmEnterpriseWithShares.tvwEnterprise, frmEnterpriseWithShares.ler), TreeView), False, m_DefSelection)
+        ' IIf evaluates both branches, so both trees are read. A SelectedIndex of
+        ' 0 on the tabs picks the enterprise tree; any other index picks the scan-profile tree.
+        CollectSelectedShares(CType(IIf(frmEnterpriseWithShares.MainTabs.SelectedIndex = 0, frmEnterpriseWithShares.tvwEnterprise, frmEnterpriseWithShares.ReportTreeView), TreeView), False, m_DefSelection)
         frmEnterpriseWithShares = Nothing
 
         If Not IsInputFromProgram Then
@@ -154,7 +154,7 @@ Partial Public Class frmManagerPowerSearchWizard
         End If
 
         _searchInfo.EnumObjectType = "Reports-Enumeration-Shares"
-        _searchInfo.HostSelectionDescriptionType = PowerExportActionEnum.SpecificShareFolder
+        _searchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
 
         'Load the share folder selection form
         objshareselectionfm = New frmShareFolderSelection()
@@ -193,7 +193,7 @@ Partial Public Class frmManagerPowerSearchWizard
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
             ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called whatever
             ' the back end is. Only the result for the active back end is passed on.
-            If AnyHostHasStatus(objParamValueList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.MSAccess, StartupModule.Gobj_Manager_DataHandler.DbName("Enumerator"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.Gobj_Manager_DataHandler.GetTableResName("Enumerator")) = True Then
+            If AnyHostHasStatus(objParamValueList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.Gobj_Manager_DataHandler.DbName("Enumerator"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.Gobj_Manager_DataHandler.GetTableResName("Enumerator")) = True Then
                 CollectSharesForHosts(objParamValueList)
             End If
             UpdateControlStates()
@@ -222,7 +222,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
-            If AnyHostHasStatus(objParamValueList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.MSAccess, StartupModule.Gobj_Manager_DataHandler.DbName("Enumerator"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.Gobj_Manager_DataHandler.GetTableResName("Enumerator")) = True Then
+            If AnyHostHasStatus(objParamValueList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.Gobj_Manager_DataHandler.DbName("Enumerator"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.Gobj_Manager_DataHandler.GetTableResName("Enumerator")) = True Then
                 CollectSharesForHosts(objParamValueList)
             End If
             UpdateControlStates()
@@ -240,7 +240,7 @@ Partial Public Class frmManagerPowerSearchWizard
         On Error Resume Next
 
         Dim strsql As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' Without a type filter there is no ORDER BY, so the row order is not fixed.
             If mGlob.ISEmpty(strFilter) Then
                 strsql = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]  = " + mGlob.Quotes("\\" & ServerName)
@@ -248,7 +248,7 @@ Partial Public Class frmManagerPowerSearchWizard
                 strsql = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]  = " + mGlob.Quotes("\\" & ServerName) + " And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
 
-        ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.sqlServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If mGlob.ISEmpty(strFilter) Then
                 strsql = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName] = " + mGlob.Quotes("\\" & ServerName)
             Else
@@ -268,7 +268,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
         ' The grid is unbound before querying, so a failed open leaves it empty.
         objgrdview.DataSource = Nothing
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If ReportHelpers.OpenOLEDBConnection(oledbCn, strDBName) = True Then
 
                 oledbda = New OleDbDataAdapter(strsql, oledbCn)
@@ -284,7 +284,7 @@ Partial Public Class frmManagerPowerSearchWizard
             End If
             ' Close is called even when the open failed.
             ReportHelpers.CloseOLEDBConnection(oledbCn)
-        ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.sqlServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ' The connection opens with an empty name, and the query reaches the database through
             ' the three-part name [strDBName].dbo.
             If ReportHelpers.OpenSQLConnection(sqlCn, "") = True Then
@@ -321,7 +321,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
 
             'Out of foreach for performance
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' In Access the status table has no prefix. sQueryResName is ByVal, so clearing it
                 ' does not affect the caller.
                 sQueryResName = String.Empty
@@ -358,7 +358,7 @@ Partial Public Class frmManagerPowerSearchWizard
     Private Sub PrepareEnumeratorDatabase(ByVal slist As List(Of String))
 
         Dim cnt As Short
-        Dim obj As NTFSManagerAnalyser.Enumerator
+        Dim obj As NTFSChangeAuditorAnalyser.Enumerator
         Dim serverName As String
         Dim sLocation As String
         Dim ServerNames() As String = Nothing
@@ -367,7 +367,7 @@ Partial Public Class frmManagerPowerSearchWizard
         StartupModule.Gobj_Manager_DataHandler.GStr_Resource = "Reports"
         StartupModule.Gobj_Manager_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
 
-        obj = New NTFSManagerAnalyser.Enumerator()
+        obj = New NTFSChangeAuditorAnalyser.Enumerator()
         obj.GObj_DataHandler = StartupModule.Gobj_Manager_DataHandler
 
         cnt = 0
@@ -392,9 +392,9 @@ Partial Public Class frmManagerPowerSearchWizard
 
 
             ' The enumerator schema is checked only when at least one server was passed in.
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 StartupModule.Gobj_Manager_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.sqlServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StartupModule.Gobj_Manager_DataHandler.CheckSQLDBTables("Enumerator")
             End If
         End If
@@ -440,7 +440,7 @@ Partial Public Class frmManagerPowerSearchWizard
             strservername = Strings.Left(strservername, Len(strservername) - 1)
         End If
 
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If mGlob.ISEmpty(strFilter) Then
                 ' DISTINCT removes duplicate account rows across the selected servers.
                 strsql = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in ( " & strservername & ")"
@@ -448,7 +448,7 @@ Partial Public Class frmManagerPowerSearchWizard
                 strsql = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in (" & strservername & ")  And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
 
-        ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.sqlServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If mGlob.ISEmpty(strFilter) Then
                 strsql = "Select distinct [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName] in ( " & strservername & ")"
             Else
@@ -463,7 +463,7 @@ Partial Public Class frmManagerPowerSearchWizard
         Dim dset As DataSet
 
         objgrdview.DataSource = Nothing
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If ReportHelpers.OpenOLEDBConnection(oledbCn, strDBName) = True Then
 
                 oledbda = New OleDbDataAdapter(strsql, oledbCn)
@@ -474,7 +474,7 @@ Partial Public Class frmManagerPowerSearchWizard
             End If
             ReportHelpers.CloseOLEDBConnection(oledbCn)
 
-        ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.strBACKENDDATABASETYPES.sqlServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             If ReportHelpers.OpenSQLConnection(sqlCn, "") = True Then
                 sqlda = New SqlClient.SqlDataAdapter(strsql, sqlCn)

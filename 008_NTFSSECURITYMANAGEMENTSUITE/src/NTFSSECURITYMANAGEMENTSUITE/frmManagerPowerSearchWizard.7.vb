@@ -36,12 +36,12 @@ Partial Public Class frmManagerPowerSearchWizard
         Me.ToolTipHelp.RemoveAll()
     End Sub
 
-    Private Sub HandleEnterKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles AccountNameTextBox.KeyDown
+    Private Sub HandleEnterKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles AccountSearchTextBox.KeyDown
         If e.KeyValue = Keys.Enter Then
             AddTypedAccount(Me.RemoveSelectedButton, New EventArgs())
         End If
     End Sub
-    Private Sub HideToolTipOnMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles AccountNameTextBox.MouseDown
+    Private Sub HideToolTipOnMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles AccountSearchTextBox.MouseDown
         Me.ToolTipHelp.RemoveAll()
     End Sub
 
@@ -117,10 +117,10 @@ Partial Public Class frmManagerPowerSearchWizard
 
         Try
 
-            If ADConnectionManager.BackEndDatabase = BE.msAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConn = CreateObject("ADODB.Connection")
                 blnConnStatus = ReportHelpers.OpenConnection(objConn, Gobj_Manager_DataHandler.DbName("Manager Power Search"))
-            ElseIf ADConnectionManager.BackEndDatabase = BE.msSQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnConnStatus = ReportHelpers.OpenDBConnectionEx(objConn, Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"))
                 strResName = Gobj_Manager_DataHandler.GetTableResName("Manager Power Search")
             End If
@@ -128,10 +128,10 @@ Partial Public Class frmManagerPowerSearchWizard
 
             If blnConnStatus Then
 
-                If ADConnectionManager.BackEndDatabase = BE.msAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRs = CreateObject("ADODB.Recordset")
                     recordsetStatus = ReportHelpers.OpenRecordSet(objRs, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(TaskName), objConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = BE.msSQL Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     recordsetStatus = mGlob.OpenRecordsetEx(objConn, objRs, "Select * from [" & strResName & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(TaskName))
                 End If
 
@@ -149,13 +149,13 @@ Partial Public Class frmManagerPowerSearchWizard
                         strServerList = strServerList & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServer) & ","
                         objRs.MoveNext()
                     Loop
-                    If ADConnectionManager.BackEndDatabase = BE.msAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(objRs, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(objRs)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BE.msAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objConn)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objConn)
@@ -190,7 +190,7 @@ Partial Public Class frmManagerPowerSearchWizard
         'Need to open connection if any of the condition is true
         If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strReportID) = False Or NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strTaskName) = False Then
 
-            If ADConnectionManager.BackEndDatabase = BE.msAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objDbConn = CreateObject("ADODB.Connection")
                 blnOpenDbConn = ReportHelpers.OpenConnection(objDbConn, strDBFullPath)
                 strResName = ""
@@ -217,7 +217,7 @@ Partial Public Class frmManagerPowerSearchWizard
                 End If
 
                 strSQLString = strSQLString & strCriteria
-                If ADConnectionManager.BackEndDatabase = BE.msAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objDbRS = CreateObject("ADODB.Recordset")
                     blnOpenRs = ReportHelpers.OpenRecordSet(objDbRS, strSQLString, objDbConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
                 Else
@@ -230,14 +230,14 @@ Partial Public Class frmManagerPowerSearchWizard
                         blnHideIdenticalPermissions = IIf(objDbRS("Hide Identical Permissions").Value = "Y", True, False)
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = BE.msAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(objDbRS, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(objDbRS)
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = BE.msAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objDbConn)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objDbConn)
@@ -247,7 +247,7 @@ Partial Public Class frmManagerPowerSearchWizard
         End If
 L0:
         If Not (objDbRS Is Nothing) Then
-            If ADConnectionManager.BackEndDatabase = BE.msAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseRecordset(objDbRS, True)
             Else
                 ReportHelpers.CloseRecordsetEx(objDbRS)
@@ -255,7 +255,7 @@ L0:
         End If
 
         If Not (objDbConn Is Nothing) Then
-            If ADConnectionManager.BackEndDatabase = BE.msAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(objDbConn)
             Else
                 ReportHelpers.CloseDBConnectionEx(objDbConn)
@@ -317,9 +317,9 @@ L1:
                     If Me.SelectedUserEnumMode.Keys.Count > 0 Then
 
                         For Each lngLocation As Integer In SelectedUserEnumMode.Keys
-                            If lngLocation = DomainTypeEnum.Workgroup Or lngLocation = DomainTypeEnum.Domain Then
+                            If lngLocation = FrmCopyPermissionsWizard.UserEnumMode.UserGroupProfile Or lngLocation = FrmCopyPermissionsWizard.UserEnumMode.ComputerProfile Then
 
-                                If lngLocation = DomainTypeEnum.Domain Then
+                                If lngLocation = FrmCopyPermissionsWizard.UserEnumMode.ComputerProfile Then
 
                                     Dim strDomainEnumMode As String = String.Empty
                                     Me.SelectedUserEnumMode.TryGetValue(lngLocation, strDomainEnumMode)
@@ -358,7 +358,7 @@ L1:
                                     End If
                                 End If
 
-                                If lngLocation = DomainTypeEnum.Workgroup Then
+                                If lngLocation = FrmCopyPermissionsWizard.UserEnumMode.UserGroupProfile Then
                                     Dim strWorkgroupProfileName As String = String.Empty
                                     Me.SelectedUserEnumMode.TryGetValue(lngLocation, strWorkgroupProfileName)
 
@@ -367,12 +367,12 @@ L1:
                                 End If
 
                                 'Save accounts in a search
-                                If ADConnectionManager.BackEndDatabase = BE.msAccess Then
+                                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                     SaveAccountsListForScanProfileSearch(Me.SummaryGrid, strSearchName, REPORT_ID, Gobj_Manager_DataHandler.DbName("Manager Power Search"))
-                                ElseIf ADConnectionManager.BackEndDatabase = BE.msSQL Then
+                                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                                     SaveAccountsListForScanProfileSQLSearch(Me.SummaryGrid, strSearchName, REPORT_ID, mGlob.NTFS_AUDITOR & "-" & My.Computer.Name)
                                 End If
-                            ElseIf lngLocation = DomainTypeEnum.IE3 Then
+                            ElseIf lngLocation = FrmCopyPermissionsWizard.UserEnumMode.Server Then
 
 
                                 Dim strCustomEnumMode As String = String.Empty
@@ -381,9 +381,9 @@ L1:
                                 AddServersForPermissionsReports(strCustomEnumMode, "Reports-Enumeration-UserGroups", strSearchName, 0, "")
                                 ValidateProfileAndStoreServers(strSearchName)
                                 'Save accounts in a search
-                                If ADConnectionManager.BackEndDatabase = BE.msAccess Then
+                                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                     SaveAccountsListForSearch(Me.SummaryGrid, strSearchName, REPORT_ID, strCustomEnumMode, Gobj_Manager_DataHandler.DbName("Manager Power Search"))
-                                ElseIf ADConnectionManager.BackEndDatabase = BE.msSQL Then
+                                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                                     SaveAccountsListSQLSearch(Me.SummaryGrid, strSearchName, REPORT_ID, strCustomEnumMode, mGlob.NTFS_AUDITOR & "-" & My.Computer.Name)
                                 End If
 
@@ -391,19 +391,19 @@ L1:
                         Next
                     Else
                         'Save accounts in a search
-                        If ADConnectionManager.BackEndDatabase = BE.msAccess Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             SaveAccountsListForSearch(Me.SummaryGrid, strSearchName, REPORT_ID, "", Gobj_Manager_DataHandler.DbName("Manager Power Search"))
-                        ElseIf ADConnectionManager.BackEndDatabase = BE.msSQL Then
+                        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                             SaveAccountsListSQLSearch(Me.SummaryGrid, strSearchName, REPORT_ID, "", mGlob.NTFS_AUDITOR & "-" & My.Computer.Name)
                         End If
 
                     End If
 
-                    SaveSharedFoldersList(Me.ResultsGrid, REPORT_ID, strSearchName, Me._sharedFolderCollection, IIf(ADConnectionManager.BackEndDatabase = BE.msAccess, Gobj_Manager_DataHandler.DbName("Manager Power Search"), Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search")), Gobj_Manager_DataHandler.GetTableResName("Manager Power Search"))
+                    SaveSharedFoldersList(Me.ResultsGrid, REPORT_ID, strSearchName, Me._sharedFolderCollection, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, Gobj_Manager_DataHandler.DbName("Manager Power Search"), Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search")), Gobj_Manager_DataHandler.GetTableResName("Manager Power Search"))
 
-                    If ADConnectionManager.BackEndDatabase = BE.msAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         SaveFolderPermBuiltinReportLevelOptionsForSearch(strSearchName, Gobj_Manager_DataHandler.DbName("Manager Power Search"), REPORT_ID, Me.chkHideIdenticalPermissions.CheckState = CheckState.Checked, Me.ShowAdvancedCheckBox.CheckState = CheckState.Checked, Me.ListAllCheckBox.CheckState = CheckState.Checked)
-                    ElseIf ADConnectionManager.BackEndDatabase = BE.msSQL Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         SaveFolderPermBuiltinReportLevelOptionsSQLForSearch(strSearchName, mGlob.NTFS_AUDITOR & "-" & My.Computer.Name, REPORT_ID, Me.chkHideIdenticalPermissions.CheckState = CheckState.Checked, Me.ShowAdvancedCheckBox.CheckState = CheckState.Checked, Me.ListAllCheckBox.CheckState = CheckState.Checked)
                     End If
 
@@ -448,12 +448,12 @@ L1:
                     For Each strDomain As String In SelectedDC.Keys
                         Dim strServerName As String = String.Empty
                         SelectedDC.TryGetValue(strDomain, strServerName)
-                        ReportHelpers.SaveSelectedServerForAccountEnumeration(strSearchName, IIf(ADConnectionManager.BackEndDatabase = BE.msAccess, Gobj_Manager_DataHandler.DbName("Manager Power Search"), Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search")), Gobj_Manager_DataHandler.GetTableResName("Manager Power Search"), strDomain, strServerName, DCOption, "", "")
+                        ReportHelpers.SaveSelectedServerForAccountEnumeration(strSearchName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, Gobj_Manager_DataHandler.DbName("Manager Power Search"), Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search")), Gobj_Manager_DataHandler.GetTableResName("Manager Power Search"), strDomain, strServerName, DCOption, "", "")
                     Next
 
                     For Each strWk1 As String In SelectedWk.Keys
                         Dim strPDC As String = String.Empty
-                        ReportHelpers.SaveSelectedServerForAccountEnumeration(strSearchName, IIf(ADConnectionManager.BackEndDatabase = BE.msAccess, Gobj_Manager_DataHandler.DbName("Manager Power Search"), Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search")), Gobj_Manager_DataHandler.GetTableResName("Manager Power Search"), "", "", DCOption, strWk1, strPDC)
+                        ReportHelpers.SaveSelectedServerForAccountEnumeration(strSearchName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, Gobj_Manager_DataHandler.DbName("Manager Power Search"), Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search")), Gobj_Manager_DataHandler.GetTableResName("Manager Power Search"), "", "", DCOption, strWk1, strPDC)
                     Next
 
                     ExecuteHostsListRename(_lastFolderPath, strSearchName)

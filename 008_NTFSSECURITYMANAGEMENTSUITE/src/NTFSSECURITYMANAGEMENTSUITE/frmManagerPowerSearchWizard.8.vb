@@ -40,7 +40,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
             If DG.Rows.Count = 0 Then
                 Exit Sub
             End If
-            If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConn = CreateObject("ADODB.Connection")
                 ' The task's existing rows are deleted before the new ones are added, so saving
                 ' again replaces the list instead of adding duplicates.
@@ -53,7 +53,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                 blnOpended = ReportHelpers.OpenDBConnectionEx(objConn, pstrDBFullPath)
             End If
             If blnOpended Then
-                If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objInnerDict = CreateObject("ADODB.Recordset")
                     ' "where 1=2" matches no rows, so the recordset is opened only for its columns
                     ' and is used just for AddNew.
@@ -112,13 +112,13 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                     Next
                     ' Each backend has its own close helper, so the recordset and the connection
                     ' are closed with the one matching the helper that opened them.
-                    If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Call ReportHelpers.CloseRecordset(objInnerDict, True)
                     Else
                         Call ReportHelpers.CloseRecordsetEx(objInnerDict)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseConnection(objConn)
                 Else
                     Call ReportHelpers.CloseDBConnectionEx(objConn)
@@ -141,7 +141,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
             Dim strIncludeFiles As String
             Dim strHideidentical As String
             If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDBFullPath) And Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strReportID) Then
-                If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' The delete runs before the insert so that each task keeps at most one
                     ' options row from this method.
                     Call ReportHelpers.DeleteTableRows("[tblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
@@ -155,7 +155,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                 End If
 
                 If blnOpended Then
-                    If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         objReader = CreateObject("ADODB.Recordset")
                         ' "WHERE 1=2" gives an empty recordset, used only to add the new row.
                         blnSuccess = ReportHelpers.OpenRecordSet(objReader, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE 1=2", objConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
@@ -176,13 +176,13 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                         objReader("Show Exact Permissions").Value = strShowExactPermissions
 
                         objReader.Update()
-                        If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             Call ReportHelpers.CloseRecordset(objReader, True)
                         Else
                             Call ReportHelpers.CloseRecordsetEx(objReader)
                         End If
                     End If
-                    If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Call ReportHelpers.CloseConnection(objConn)
 
                     Else
@@ -194,14 +194,14 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
 ' the connection and recordset are closed even when a step raised an error.
 L0:
             If Not objReader Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseRecordset(objReader, True)
                 Else
                     Call ReportHelpers.CloseRecordsetEx(objReader)
                 End If
             End If
             If Not objConn Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseConnection(objConn)
                 Else
                     Call ReportHelpers.CloseDBConnectionEx(objConn)
@@ -227,7 +227,7 @@ L1:
             Dim strSourceTableName As String = String.Empty
             Dim strSQLString As String = String.Empty
             Try
-                If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objConn = CreateObject("ADODB.Connection")
                     blnOpended = ReportHelpers.OpenConnection(objConn, Gobj_Manager_DataHandler.DbName("Manager Power Search"))
                     strSQLString = "Update [tblHostsListForObjectEnum] Set [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strNewTaskName) & "where [TaskName]=" _
@@ -245,7 +245,7 @@ L1:
                     ' The update runs only when the connection opened. A failed open leaves the
                     ' rows under the old name without raising an error.
                     objConn.Execute(strSQLString)
-                    If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Call ReportHelpers.CloseConnection(objConn)
                     Else
                         Call ReportHelpers.CloseDBConnectionEx(objConn)
@@ -269,7 +269,7 @@ L1:
             Dim blnOpended As Boolean = False
             Dim strSQLString As String
             Try
-                If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objConn = CreateObject("ADODB.Connection")
                     blnOpended = ReportHelpers.OpenConnection(objConn, Gobj_Manager_DataHandler.DbName("Manager Power Search"))
                 ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
@@ -281,7 +281,7 @@ L1:
                     strSQLString = "Update [tblHostsListForObjectEnum] Set [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strNewTaskName) & "where [TaskName]=" _
                                          & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_lastFolderPath)
 
-                    If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         objReader = CreateObject("ADODB.Recordset")
                         blnSuccess = ReportHelpers.OpenRecordSet(objReader, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_lastFolderPath), objConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                     ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
@@ -296,14 +296,14 @@ L1:
                             objReader.Update()
                             objReader.MoveNext()
                         End While
-                        If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             Call ReportHelpers.CloseRecordset(objReader, True)
                         Else
                             Call ReportHelpers.CloseRecordsetEx(objReader)
                         End If
 
                     End If
-                    If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Call ReportHelpers.CloseConnection(objConn)
                     Else
                         Call ReportHelpers.CloseDBConnectionEx(objConn)
@@ -326,7 +326,7 @@ L1:
             Dim strSourceTableName As String = String.Empty
             Dim strSQLString As String = String.Empty
             Try
-                If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objConn = CreateObject("ADODB.Connection")
                     blnOpended = ReportHelpers.OpenConnection(objConn, Gobj_Manager_DataHandler.DbName("Manager Power Search"))
                     strSQLString = "Update [tblReportHostInputSettings] Set [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strNewTaskName) & "where [TaskName]=" _
@@ -342,7 +342,7 @@ L1:
 
                 If blnOpended Then
                     objConn.Execute(strSQLString)
-                    If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Call ReportHelpers.CloseConnection(objConn)
                     Else
                         Call ReportHelpers.CloseDBConnectionEx(objConn)
@@ -365,7 +365,7 @@ L1:
             Dim blnSuccess As Boolean = False
             Dim blnOpended As Boolean = False
             Try
-                If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objConn = CreateObject("ADODB.Connection")
                     blnOpended = ReportHelpers.OpenConnection(objConn, Gobj_Manager_DataHandler.DbName("Manager Power Search"))
                 ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
@@ -373,7 +373,7 @@ L1:
                 End If
 
                 If blnOpended Then
-                    If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         objReader = CreateObject("ADODB.Recordset")
                         blnSuccess = ReportHelpers.OpenRecordSet(objReader, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_lastFolderPath), objConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                     ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
@@ -388,13 +388,13 @@ L1:
                             objReader.Update()
                             objReader.MoveNext()
                         End While
-                        If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             Call ReportHelpers.CloseRecordset(objReader, True)
                         Else
                             Call ReportHelpers.CloseRecordsetEx(objReader)
                         End If
                     End If
-                    If ADConnectionManager.BackEndDatabase = DBType.ADODB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Call ReportHelpers.CloseConnection(objConn)
                     Else
                         Call ReportHelpers.CloseDBConnectionEx(objConn)

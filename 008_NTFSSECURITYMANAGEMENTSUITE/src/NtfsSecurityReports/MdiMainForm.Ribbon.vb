@@ -111,6 +111,36 @@ Partial Friend Class MainForm
                 objSecurityViewer.MdiParent = Me
                 AppConstants.IsLocationChanged = True
                 objSecurityViewer.Show()
+            Case "ManagerDACLPowerSearch", "ManagerSavedPowerSearch"
+                ' A new search goes through the manager power search wizard, a saved one through
+                ' the saved searches list; either way the selection is shown in the report viewer.
+                Dim objManagerSearchInfo As New NTFSSECURITYMANAGEMENTSUITE.BuiltinReportSelectionInfo
+                Dim blnRunManagerSearch As Boolean
+                ReportHelpers.IsSearchReport = True
+                If TaskName = "ManagerDACLPowerSearch" Then
+                    Dim objManagerWizard As New NTFSSECURITYMANAGEMENTSUITE.frmManagerPowerSearchWizard
+                    objManagerSearchInfo.ReportCategory = "Manager Power Search"
+                    objManagerSearchInfo.IspermissionReport = True
+                    objManagerSearchInfo.IsSearchReport = True
+                    objManagerSearchInfo.IsDialogCancelled = True
+                    objManagerWizard.BRSelectionInfoObject = objManagerSearchInfo
+                    objManagerWizard.ShowDialog()
+                    blnRunManagerSearch = Not objManagerSearchInfo.IsDialogCancelled
+                Else
+                    Dim objManagerSaved As New NTFSSECURITYMANAGEMENTSUITE.frmManagerSearchMain
+                    objManagerSaved.MObjReportInfo = objManagerSearchInfo
+                    Dim dlgManagerSaved As DialogResult = objManagerSaved.ShowDialog()
+                    blnRunManagerSearch = (dlgManagerSaved = DialogResult.OK Or dlgManagerSaved = DialogResult.Yes)
+                End If
+                If blnRunManagerSearch Then
+                    Dim objManagerReport As New NTFSSECURITYMANAGEMENTSUITE.frmManagerPowerSearchReports
+                    objManagerReport.BRSelectionInfoObject = objManagerSearchInfo
+                    Me.IsMdiContainer = True
+                    objManagerReport.MdiParent = Me
+                    objManagerReport.Show()
+                    objManagerReport.BringToFront()
+                    objManagerReport.Collect(False)
+                End If
             Case "AboutNTFSSecurityManagementSuite"
                 AboutNTFSSecurityManagementSuite()
             Case "Help"
