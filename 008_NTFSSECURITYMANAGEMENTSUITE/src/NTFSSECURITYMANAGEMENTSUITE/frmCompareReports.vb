@@ -284,7 +284,7 @@ Public Class frmCompareReports
         ' columns come from the data fill.
         Grd1.ColumnCount = 0
         ''''' Increment the No of Windows
-        GI_ActiveWindows = GI_ActiveWindows + 1
+        NtfsSecurityReports.ReportHelpers.GI_ActiveWindows = NtfsSecurityReports.ReportHelpers.GI_ActiveWindows + 1
 
         If (My.Forms.MainForm.tmrAction.Enabled = True) Then
             ' The form needs a parent here, because Me.Parent is read without a check. For
@@ -369,7 +369,7 @@ Public Class frmCompareReports
 
             txtCurrentlyProcessedFolderName.Visible = False
             txtStatus.Text = "Loading data..."
-            LockWindowUpdate(Me.Handle.ToInt32())
+            NtfsSecurityReports.ReportHelpers.LockWindowUpdate(Me.Handle.ToInt32())
 
             If ADConnectionManager.BackEndDatabase = 0 Then
                 strDBName = GObj_DataHandler.DbName("Comparison")
@@ -409,7 +409,7 @@ Public Class frmCompareReports
             rptCollector.Collect(CRSelectionInfo.ReportKey, objProcessingDlg.GetCancelDialogHWND, blnRefresh, Nothing, Nothing, Nothing, CRSelectionInfo.SharedFolderList, strObjectList, Nothing, False, CRSelectionInfo.CompareExportFile)
             txtCurrentlyProcessedFolderName.Visible = False
             txtStatus.Text = "Loading data..."
-            LockWindowUpdate(Me.Handle.ToInt32())
+            NtfsSecurityReports.ReportHelpers.LockWindowUpdate(Me.Handle.ToInt32())
 
 
             If ADConnectionManager.BackEndDatabase = 0 Then
@@ -832,7 +832,7 @@ Public Class frmCompareReports
             For iCols = 0 To Grd1.ColumnCount - 1
                 ' CellPainting fires once per cell, and every column is passed to MergeSelectedRow
                 ' on each call.
-                MergeSelectedRow(eventSender, iCols, eventArgs)
+                App.GridViews.GridViewEnhancer.MergeSelectedRow(eventSender, iCols, eventArgs)
 
             Next
             ' The last column is sized here instead of in the designer, because columns only exist

@@ -31,7 +31,6 @@ Partial Public Class frmCompareShares
         _isCheckChangePending = False
     End Sub
 
-    Public Property IsDirectoryEnumerated As Boolean
 
     Private Function LoadSharesToTreeView(ByVal lstServerNames As List(Of String), ByVal objParentNode As TreeNode, ByVal strDatabasePath As String, ByVal strTablePrefix As String, ByVal blnCheckState As Boolean, ByVal blnIsScan As Boolean) As Boolean
         Dim objConnection As Object = Nothing
@@ -126,7 +125,7 @@ Partial Public Class frmCompareShares
         ' must have at least one child. A "torch" first child marks servers that are not loaded
         ' yet.
         If _currentNode.FirstNode.ImageKey = "torch" Then
-            MainForm.msg.Text = "Searching servers in '" & _currentNode.Text & "' domain..."
+            My.Forms.MainForm.msg.Text = "Searching servers in '" & _currentNode.Text & "' domain..."
             If _fillUnchecked Then
                 ReportHelpers.FillTreeWithComputersEXForShares(ReportTree, _currentNode, False, "unchecked", "", True, True, False)
             Else
@@ -134,7 +133,7 @@ Partial Public Class frmCompareShares
             End If
             ' Lets the status text repaint before it is cleared.
             Application.DoEvents()
-            MainForm.msg.Text = ""
+            My.Forms.MainForm.msg.Text = ""
 
             If _currentNode.Checked AndAlso
           _currentNode.Checked Or Not _currentNode.Checked Then
@@ -205,7 +204,7 @@ Partial Public Class frmCompareShares
                     _currentFolderName = _currentNode.Text
                     ShowEnumerationDialog()
                     Application.DoEvents()
-                    MainForm.msg.Text = ""
+                    My.Forms.MainForm.msg.Text = ""
                     If IsNothing(_currentNode.FirstNode) Then Exit Sub
                 End If
             End If
@@ -213,22 +212,22 @@ Partial Public Class frmCompareShares
         If _currentNode.Tag = "server" And _currentNode.FirstNode.Tag = "#SHARE#" Then
             If _currentNode.Nodes.ContainsKey("#SHARE#") = True Then _currentNode.Nodes("#SHARE#").Remove()
             If _currentNode.Nodes.ContainsKey("#USER_NAME#") = True Then _currentNode.Nodes("#USER_NAME#").Remove()
-            MainForm.msg.Text = "Searching shares in" & "Workstations " & "'" & _currentNode.Text & "' ..."
+            My.Forms.MainForm.msg.Text = "Searching shares in" & "Workstations " & "'" & _currentNode.Text & "' ..."
             ' For "server" nodes the domain is the grandparent's text, for example "CORP" and
             ' "SRV01" give "CORP\SRV01". The "scanserver" case below uses the parent's text
             ' instead.
             ProcessManualUserServerInput(_currentNode.Parent.Parent.Text & "\" & _currentNode.Text, True, _currentNode, False)
             Application.DoEvents()
-            MainForm.msg.Text = ""
+            My.Forms.MainForm.msg.Text = ""
         End If
 
         If _currentNode.Tag = "scanserver" Then
             If _currentNode.Nodes.ContainsKey("#SHARE#") = True Then _currentNode.Nodes("#SHARE#").Remove()
             If _currentNode.Nodes.ContainsKey("#USER_NAME#") = True Then _currentNode.Nodes("#USER_NAME#").Remove()
-            MainForm.msg.Text = "Searching shares in" & "Workstations " & "'" & _currentNode.Text & "' ..."
+            My.Forms.MainForm.msg.Text = "Searching shares in" & "Workstations " & "'" & _currentNode.Text & "' ..."
             ProcessManualUserServerInput(_currentNode.Parent.Text & "\" & _currentNode.Text, True, _currentNode, True)
             Application.DoEvents()
-            MainForm.msg.Text = ""
+            My.Forms.MainForm.msg.Text = ""
         End If
 
 
@@ -252,10 +251,10 @@ Partial Public Class frmCompareShares
                     If TreeNode.Tag = "scanserver" Then
                         If TreeNode.Nodes.ContainsKey("#SHARE#") = True Then TreeNode.Nodes("#SHARE#").Remove()
                         If TreeNode.Nodes.ContainsKey("#USER_NAME#") = True Then TreeNode.Nodes("#USER_NAME#").Remove()
-                        MainForm.msg.Text = "Searching shares in" & "Workstations " & "'" & TreeNode.Text & "' ..."
+                        My.Forms.MainForm.msg.Text = "Searching shares in" & "Workstations " & "'" & TreeNode.Text & "' ..."
                         ProcessManualUserServerInput(TreeNode.Parent.Text & "\" & TreeNode.Text, True, TreeNode, True)
                         Application.DoEvents()
-                        MainForm.msg.Text = ""
+                        My.Forms.MainForm.msg.Text = ""
 
                     End If
                     Call TraverseSubNodeAndEnumerateShares(TreeNode)
@@ -276,10 +275,10 @@ Partial Public Class frmCompareShares
             If SubNode.Nodes.ContainsKey("#SHARE#") = True Then SubNode.Nodes("#SHARE#").Remove()
 
             If SubNode.Nodes.ContainsKey("#USER_NAME#") = True Then SubNode.Nodes("#USER_NAME#").Remove()
-            MainForm.msg.Text = "Searching shares in" & "Workstations " & "'" & SubNode.Text & "' ..."
+            My.Forms.MainForm.msg.Text = "Searching shares in" & "Workstations " & "'" & SubNode.Text & "' ..."
             ProcessManualUserServerInput(SubNode.Parent.Text & "\" & SubNode.Text, True, SubNode, True)
             Application.DoEvents()
-            MainForm.msg.Text = ""
+            My.Forms.MainForm.msg.Text = ""
 
         End If
         Dim TreeNode As TreeNode
@@ -290,7 +289,7 @@ Partial Public Class frmCompareShares
         End If
     End Sub
 
-    Private Sub OnAddDomainClicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAddNewDomain.Click
+    Private Sub OnAddDomainClicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BrowseButton.Click
         Try
             Dim frmAddNewDomain As New NTFSSecurityManagementSuiteCommon.frmEnumeration
             frmAddNewDomain.Text = "Add domain"
@@ -298,7 +297,7 @@ Partial Public Class frmCompareShares
             frmAddNewDomain.lblDomainName.Text = "      Domain Name: "
             frmAddNewDomain.lblDomainName.Location = New System.Drawing.Point(25, 64)
 
-            frmAddNewDomain.OperationMode = enumOperationMode.AddNewDomian
+            frmAddNewDomain.OperationMode = NTFSSecurityManagementSuiteCommon.frmEnumeration.Mode.Create
             If frmAddNewDomain.ShowDialog() = DialogResult.OK Then
 
                 ' Saved connections are reloaded only after OK.
@@ -320,7 +319,7 @@ Partial Public Class frmCompareShares
             If IsNothing(objUserProfileInfoObject) = True Then
                 objUserProfileInfoObject = New ShareProfileInfo
             End If
-            objUserProfileInfoObject.OperationMode = enumOperationMode.SaveNewProfile
+            objUserProfileInfoObject.OperationMode = 0
             objUserProfileInfoObject.ProfileName = String.Empty
             objUserProfileInfoObject.ErrorLogFile = mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
             objUserProfileInfoObject.AppPath = mGlob.CurrentPath("", False)

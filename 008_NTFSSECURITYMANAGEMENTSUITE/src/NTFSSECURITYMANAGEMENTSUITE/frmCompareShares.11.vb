@@ -11,8 +11,6 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
 Partial Public Class frmCompareShares
     Inherits System.Windows.Forms.Form
 
-    Public Property SelectedButtonIndex As Integer
-
     Private Sub HandleNodeMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles ReportTree.NodeMouseClick
 
         Dim nodeCheck As TreeNode = e.Node
@@ -106,14 +104,14 @@ Partial Public Class frmCompareShares
                     nodeCheck.Nodes.Item("#USER_NAME#").Remove()
                 End If
 
-                MainForm.msg.Text = "Searching shares inWorkstations '" + nodeCheck.Text + "' ..."
+                My.Forms.MainForm.msg.Text = "Searching shares inWorkstations '" + nodeCheck.Text + "' ..."
                 ' The path is built from the grandparent node's text, e.g. "CORP" two levels up
                 ' and node "FS01" give "CORP\FS01".
                 ProcessManualUserServerInput(nodeCheck.Parent.Parent.Text & "\" & nodeCheck.Text, True, nodeCheck, False)
                 ' Lets the status text paint before it is cleared. Other queued UI events,
                 ' including further clicks, can run here.
                 Application.DoEvents()
-                MainForm.msg.Text = ""
+                My.Forms.MainForm.msg.Text = ""
             End If
 
             If nodeCheck.Tag = "scanserver" And nodeCheck.FirstNode.Tag = "#USER_NAME#" Then
@@ -125,12 +123,12 @@ Partial Public Class frmCompareShares
                     nodeCheck.Nodes.Item("#USER_NAME#").Remove()
                 End If
 
-                MainForm.msg.Text = "Searching shares inWorkstations '" + nodeCheck.Text + "' ..."
+                My.Forms.MainForm.msg.Text = "Searching shares inWorkstations '" + nodeCheck.Text + "' ..."
                 ' Scan-profile servers use their direct parent's text instead, e.g. parent "CORP"
                 ' and "FS01" give "CORP\FS01", and pass True as the last argument.
                 ProcessManualUserServerInput(nodeCheck.Parent.Text & "\" & nodeCheck.Text, True, nodeCheck, True)
                 Application.DoEvents()
-                MainForm.msg.Text = ""
+                My.Forms.MainForm.msg.Text = ""
             End If
 
         End If
@@ -206,7 +204,7 @@ Partial Public Class frmCompareShares
             Me.tvwEnterprise.Nodes.Clear()
 
             If EnterpriseOption.Checked Then
-                ADConnectionManager.EnumerationMode = EnumerationModes.None
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
 
                 FilterCheck.Enabled = False
                 RecurseCheck.Enabled = False
@@ -226,7 +224,7 @@ Partial Public Class frmCompareShares
                 RecurseCheck.Checked = ADConnectionManager.IsADServers
                 FilterCheck.Checked = ADConnectionManager.IsADDomainControllers
 
-                ADConnectionManager.EnumerationMode = EnumerationModes.AD
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration
 
             End If
 
@@ -312,7 +310,7 @@ Partial Public Class frmCompareShares
                 ReportHelpers.SetToolBarButtonsImage(tbrTools, IconList)
                 GetEnumSettings()
 
-                If ADConnectionManager.EnumerationMode = EnumerationModes.None Then
+                If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
                     ' Checking this option can raise the mode handler, which clears and refills
                     ' the tree before the fill below runs.
                     EnterpriseOption.Checked = True
@@ -374,7 +372,7 @@ Partial Public Class frmCompareShares
         Try
             Dim retval As Boolean
             Dim objeventargs As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogResultEnum
-            retval = ReportHelpers.InvokeScanProfileMgr(NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogStyleEnum.CompareScan, objeventargs, Nothing, "IsMissing", "IsMissing")
+            retval = ReportHelpers.InvokeScanProfileMgr(NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogStyleEnum.spDialogStyleClose, objeventargs, Nothing, "IsMissing", "IsMissing")
             ' Children under "SCANROOTSlash" are cleared before the refill so computers are not
             ' listed twice. If that key is missing, Item returns Nothing and the error is logged.
             Me.ReportTree.Nodes.Item("SCANROOTSlash").Nodes.Clear()
@@ -506,7 +504,7 @@ Partial Public Class frmCompareShares
 
     End Sub
 
-    Private Sub ReloadDomainTree(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuRefreshTree.Click
+    Private Sub ReloadDomainTree(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles RefreshToolButton.Click
         Me.tvwEnterprise.Nodes.Clear()
         ReportHelpers.FillTreeWithDomainsEXWithSeperator(Me.tvwEnterprise, gobjReportInfo.LoadOnlyDomain, False, "computers", False)
         Me.tvwEnterprise.Nodes.Item(0).Expand()
@@ -536,7 +534,7 @@ Partial Public Class frmCompareShares
         ' A "torch" first child is the placeholder for a domain whose computers are not loaded
         ' yet; the fill replaces it.
         If nodeThis.FirstNode.ImageKey = "torch" Then
-            MainForm.msg.Text = "Searching servers in '" + nodeThis.Text + "' domain..."
+            My.Forms.MainForm.msg.Text = "Searching servers in '" + nodeThis.Text + "' domain..."
 
             ' _fillUnchecked decides whether computers are added with the "unchecked" image or as
             ' "greencomputer" nodes.
@@ -546,7 +544,7 @@ Partial Public Class frmCompareShares
                 ReportHelpers.FillTreeWithComputersEXForShares(Me.tvwEnterprise, nodeThis, True, "greencomputer", "", True, True, False)
             End If
             Application.DoEvents()
-            MainForm.msg.Text = ""
+            My.Forms.MainForm.msg.Text = ""
 
             ' The condition reduces to the node being checked, and the assignment then clears that
             ' check after the fill.
@@ -568,10 +566,10 @@ Partial Public Class frmCompareShares
                 nodeThis.Nodes.Item("#USER_NAME#").Remove()
             End If
 
-            MainForm.msg.Text = "Searching shares inWorkstations '" + nodeThis.Text + "' ..."
+            My.Forms.MainForm.msg.Text = "Searching shares inWorkstations '" + nodeThis.Text + "' ..."
             ProcessManualUserServerInput(nodeThis.Parent.Parent.Text & "\" & nodeThis.Text, True, nodeThis, False)
             Application.DoEvents()
-            MainForm.msg.Text = ""
+            My.Forms.MainForm.msg.Text = ""
         End If
 
         ' Placeholders are always removed from scan servers, but shares are looked up only while
@@ -587,10 +585,10 @@ Partial Public Class frmCompareShares
             End If
 
             If Not blnNotEnumerateShare Then
-                MainForm.msg.Text = "Searching shares inWorkstations '" + nodeThis.Text + "' ..."
+                My.Forms.MainForm.msg.Text = "Searching shares inWorkstations '" + nodeThis.Text + "' ..."
                 ProcessManualUserServerInput(nodeThis.Parent.Text & "\" & nodeThis.Text, True, nodeThis, True)
                 Application.DoEvents()
-                MainForm.msg.Text = ""
+                My.Forms.MainForm.msg.Text = ""
             End If
 
         End If

@@ -59,22 +59,22 @@ Partial Public Class frmCompareShares
             If objNode.Tag = "server" And objNode.FirstNode.Tag = "#SHARE#" Then
                 If objNode.Nodes.ContainsKey("#SHARE#") Then objNode.Nodes.Item("#SHARE#").Remove()
                 If objNode.Nodes.ContainsKey("#USER_NAME#") Then objNode.Nodes.Item("#USER_NAME#").Remove()
-                MainForm.msg.Text = "Searching shares inWorkstations '" & objNode.Text & "' ..."
+                My.Forms.MainForm.msg.Text = "Searching shares inWorkstations '" & objNode.Text & "' ..."
                 ' A plain server is addressed by its grandparent's text and its own, joined with a
                 ' backslash. A scan server uses its direct parent instead.
                 ProcessManualUserServerInput(objNode.Parent.Parent.Text & "\" & objNode.Text, True, objNode, False)
                 ' Pending window messages are processed before the status text is cleared.
                 Application.DoEvents()
-                MainForm.msg.Text = ""
+                My.Forms.MainForm.msg.Text = ""
             End If
 
             If objNode.Tag = "scanserver" And objNode.FirstNode.Tag = "#USER_NAME#" Then
                 If objNode.Nodes.ContainsKey("#SHARE#") Then objNode.Nodes.Item("#SHARE#").Remove()
                 If objNode.Nodes.ContainsKey("#USER_NAME#") Then objNode.Nodes.Item("#USER_NAME#").Remove()
-                MainForm.msg.Text = "Searching shares inWorkstations '" & objNode.Text & "' ..."
+                My.Forms.MainForm.msg.Text = "Searching shares inWorkstations '" & objNode.Text & "' ..."
                 ProcessManualUserServerInput(objNode.Parent.Text & "\" & objNode.Text, True, objNode, True)
                 Application.DoEvents()
-                MainForm.msg.Text = ""
+                My.Forms.MainForm.msg.Text = ""
             End If
 
         End If

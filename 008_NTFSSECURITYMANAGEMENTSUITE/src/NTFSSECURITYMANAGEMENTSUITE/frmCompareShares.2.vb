@@ -25,12 +25,10 @@ Partial Public Class frmCompareShares
     Public WithEvents tbrTools As ToolStrip
 
 #Region "Declarations"
-    Private WithEvents mobjProcessingDialog As ProcessingDialog
+    Private WithEvents mobjProcessingDialog As ProgressDialogController
 #End Region
 
     Private WithEvents mobjupdateDialog As ProgressDialogController
-
-    Public Property SelectedButtonIndex() As Integer
 
     Public Property IsErrorFreeStatus() As Boolean
         Get

@@ -48,7 +48,7 @@ Partial Public Class frmCompareShares
         '---Populate Servers---
         If _currentNode.FirstNode.ImageKey = "torch" Then
 
-            MainForm.msg.Text = "Searching servers in '" & _currentNode.Text & "' domain..."
+            My.Forms.MainForm.msg.Text = "Searching servers in '" & _currentNode.Text & "' domain..."
             ' The flag only picks the icon and checked state of the added computers: "unchecked"
             ' versus "greencomputer".
             If _fillUnchecked Then
@@ -57,7 +57,7 @@ Partial Public Class frmCompareShares
                 ReportHelpers.FillTreeWithComputersEXForShares(Me.tvwEnterprise, _currentNode, True, "greencomputer", "", True, True, False)
             End If
             Application.DoEvents()
-            MainForm.msg.Text = ""
+            My.Forms.MainForm.msg.Text = ""
             ' The second clause is always true, so this runs only for a checked domain node, which
             ' is then unchecked before the synthetic click.
             If _currentNode.Checked = True AndAlso (_currentNode.Checked = True Or _currentNode.Checked = False) Then
@@ -124,7 +124,7 @@ Partial Public Class frmCompareShares
                         _currentFolderName = _currentNode.Text
                         Call ShowEnumerationDialog()
                         Application.DoEvents()
-                        MainForm.msg.Text = ""
+                        My.Forms.MainForm.msg.Text = ""
                         ' Nothing more to do when enumeration added no children.
                         If IsNothing(_currentNode.FirstNode) Then
                             Exit Sub
@@ -144,12 +144,12 @@ Partial Public Class frmCompareShares
             If _currentNode.Nodes.ContainsKey("#USER_NAME#") = True Then
                 _currentNode.Nodes.Item("#USER_NAME#").Remove()
             End If
-            MainForm.msg.Text = "Searching shares inWorkstations '" & _currentNode.Text & "' ..."
+            My.Forms.MainForm.msg.Text = "Searching shares inWorkstations '" & _currentNode.Text & "' ..."
             ' "server" nodes sit two levels below their prefix node, "scanserver" nodes directly
             ' under it, hence Parent.Parent here and Parent below.
             Call ProcessManualUserServerInput(_currentNode.Parent.Parent.Text & "\" & _currentNode.Text, True, _currentNode, False)
             Application.DoEvents()
-            MainForm.msg.Text = ""
+            My.Forms.MainForm.msg.Text = ""
 
         End If
         If _currentNode.Tag = "scanserver" Then
@@ -160,11 +160,11 @@ Partial Public Class frmCompareShares
             If _currentNode.Nodes.ContainsKey("#USER_NAME#") = True Then
                 _currentNode.Nodes.Item("#USER_NAME#").Remove()
             End If
-            MainForm.msg.Text = "Searching shares inWorkstations '" & _currentNode.Text & "' ..."
+            My.Forms.MainForm.msg.Text = "Searching shares inWorkstations '" & _currentNode.Text & "' ..."
 
             Call ProcessManualUserServerInput(_currentNode.Parent.Text & "\" & _currentNode.Text, True, _currentNode, True)
             Application.DoEvents()
-            MainForm.msg.Text = ""
+            My.Forms.MainForm.msg.Text = ""
 
         End If
         '-------------------------------------------
@@ -252,11 +252,11 @@ Partial Public Class frmCompareShares
                 If nNodeToCheck.Nodes.ContainsKey("#USER_NAME#") = True Then
                     nNodeToCheck.Nodes.Item("#USER_NAME#").Remove()
                 End If
-                MainForm.msg.Text = "Searching shares in" & "Workstations '" & nNodeToCheck.Text & "' ..."
+                My.Forms.MainForm.msg.Text = "Searching shares in" & "Workstations '" & nNodeToCheck.Text & "' ..."
 
                 Call ProcessManualUserServerInput(nNodeToCheck.Parent.Parent.Text & "\" & nNodeToCheck.Text, True, nNodeToCheck, False)
                 Application.DoEvents()
-                MainForm.msg.Text = ""
+                My.Forms.MainForm.msg.Text = ""
             End If
             If nNodeToCheck.Tag = "scanserver" And nNodeToCheck.FirstNode.Tag = "#USER_NAME#" Then
                 If nNodeToCheck.Nodes.ContainsKey("#SHARE#") = True Then
@@ -265,11 +265,11 @@ Partial Public Class frmCompareShares
                 If nNodeToCheck.Nodes.ContainsKey("#USER_NAME#") = True Then
                     nNodeToCheck.Nodes.Item("#USER_NAME#").Remove()
                 End If
-                MainForm.msg.Text = "Searching shares in" & "Workstations '" & nNodeToCheck.Text & "' ..."
+                My.Forms.MainForm.msg.Text = "Searching shares in" & "Workstations '" & nNodeToCheck.Text & "' ..."
 
                 Call ProcessManualUserServerInput(nNodeToCheck.Parent.Text & "\" & nNodeToCheck.Text, True, nNodeToCheck, True)
                 Application.DoEvents()
-                MainForm.msg.Text = ""
+                My.Forms.MainForm.msg.Text = ""
             End If
         End If
         If nNodeToCheck.Tag = "rootscan" And (nNodeToCheck.ImageKey = "Shares") Then
@@ -335,12 +335,12 @@ Partial Public Class frmCompareShares
     Private Sub ShowEnumerationDialog()
         Try
 
-            mobjProcessingDialog = New ProcessingDialog
+            mobjProcessingDialog = New ProgressDialogController
             '---
 
             mobjProcessingDialog.DialogCaption = "Enumerating..."
             mobjProcessingDialog.DataCollectorObject = Me
-            mobjProcessingDialog.ProgressDialog = frmStatusDialog
+            mobjProcessingDialog.ProgressDialog = My.Forms.ProgressDialog
             ' Shown modally, so the caller resumes only after the dialog closes.
             mobjProcessingDialog.ShowDialog()
             '----
@@ -404,7 +404,7 @@ Partial Public Class frmCompareShares
                     ' System folders get no node and do not advance the progress position.
                     If (pdObject.Attributes And FileAttributes.System) <> FileAttributes.System Then
                         If Not mobjProcessingDialog Is Nothing Then
-                            If mobjProcessingDialog.CancelButtonclicked = False Then
+                            If NtfsSecurityReports.ReportHelpers.isReportCancelled = False Then
                                 pnewSubFolderNode = _currentNode.Nodes.Add(pszDirectory, pdObject.Name, "Folder", "Folder")
                                 ' The position counts only added folders while the total includes
                                 ' skipped system folders, so the bar may stop short of full.
@@ -455,7 +455,7 @@ Partial Public Class frmCompareShares
                     ' Once cancel is clicked no further files are added; after a cancelled folder
                     ' pass this loop adds nothing.
                     If Not mobjProcessingDialog Is Nothing Then
-                        If mobjProcessingDialog.CancelButtonclicked = False Then
+                        If NtfsSecurityReports.ReportHelpers.isReportCancelled = False Then
                             NodeFileEmp.Nodes.Add(pszFileName, pndNewSubFolderNode.Text, "File", "File")
                             mobjProcessingDialog.SetProgress(pintloop, paryFiles.Length)
                             pintloop = pintloop + 1

@@ -31,7 +31,7 @@ Partial Public Class frmCompareShares
             blnOpenConnection = False
             blnrs = False
 
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = adsAccessDatabase Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objcon = CreateObject("ADODB.Connection")
                 ' With Access, strTablesName stays empty, so the queries below use the bare table
                 ' name.
@@ -40,7 +40,7 @@ Partial Public Class frmCompareShares
                 Else
                     blnOpenConnection = OpenConnection(objcon, GObj_DataHandler.DbName("Power Search"))
                 End If
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = adsSQLServerDatabase Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If Not gobjReportInfo.IsSearchReport Then
                     blnOpenConnection = OpenDBConnectionEx(objcon, GObj_DataHandler.SingleSQLDbName("Reports"))
                     strTablesName = GObj_DataHandler.GetTableResName("Reports")
@@ -62,11 +62,11 @@ Partial Public Class frmCompareShares
                     objcon.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & strTablesName & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , 128)
                 End If
 
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = adsAccessDatabase Then 'ACCESS
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then 'ACCESS
                     ors = CreateObject("ADODB.Recordset")
                     ' "where 1=2" returns no rows. The recordset is opened only to add new rows.
                     blnrs = OpenRecordSet(ors, "Select * from tblHostsListForObjectEnum where 1=2", objcon, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = adsSQLServerDatabase Then 'SQL
+                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then 'SQL
                     blnrs = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(objcon, ors, "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & strTablesName & "tblHostsListForObjectEnum] where 1=2")
                 End If
 
@@ -85,7 +85,7 @@ Partial Public Class frmCompareShares
                         ors("Enum Object Type") = strEnumObjectType
                         ors.Update()
                     Next
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = adsAccessDatabase Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(ors, True)
                     Else
                         CloseRecordsetEx(ors)
@@ -93,7 +93,7 @@ Partial Public Class frmCompareShares
 
 
                 End If
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = adsAccessDatabase Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(objcon)
                 Else
                     CloseDBConnectionEx(objcon)
@@ -181,7 +181,7 @@ ErrHandler:
         ' sure that release line is always reached.
         LockWindowUpdate(Me.Handle.ToInt32())
 
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = adsAccessDatabase Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objcon = CreateObject("ADODB.Connection")
             blnOpenConnection = OpenConnection(objcon, GObj_DataHandler.DbName("Power Search"))
         Else
@@ -191,7 +191,7 @@ ErrHandler:
 
         If blnOpenConnection Then
             strSQL = "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & strTablesName & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName)
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = adsAccessDatabase Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ors = CreateObject("ADODB.Recordset")
                 blnrs = OpenRecordSet(ors, strSQL, objcon, ReportHelpers.CursorTypes.adOpenDynamic, ReportHelpers.LockTypes.adLockPessimistic)
             Else
@@ -227,14 +227,14 @@ ErrHandler:
                         ors.MoveNext()
                     End While
                 End If
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = adsAccessDatabase Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(ors, True)
                 Else
                     CloseRecordsetEx(ors)
                 End If
             End If
 
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = adsAccessDatabase Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objcon)
             Else
                 CloseDBConnectionEx(objcon)
@@ -292,7 +292,7 @@ ErrHandler:
         End If
     End Sub
 
-    Private Sub RebuildComputerTree(ByVal sender As Object, ByVal e As System.EventArgs) Handles kxa.Click
+    Private Sub RebuildComputerTree(ByVal sender As Object, ByVal e As System.EventArgs) Handles ScanToolButton.Click
         Dim strBindServer As String = ""
         Dim blnBindResult As Boolean = False
         NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetBindingOptions(strBindServer, blnBindResult, Nothing, True)

@@ -15,7 +15,7 @@ Partial Public Class frmCompareShares
 #Region "Events"
     Private Sub OkButtonClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdOK.Click
         Try
-            Dim profileType As ComputerListType
+            Dim profileType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum
             Dim reportKey, reportText As String
             Dim hostList As List(Of String)
             Dim computerList, computerInfo, domainList, domainInfo As Object
@@ -29,12 +29,12 @@ Partial Public Class frmCompareShares
 
             ' If neither option is checked, the enumeration mode from the previous run is kept and
             ' saved below.
-            If EnterpriseOption.Checked Then ADConnectionManager.EnumerationMode = mVariables.EnumerationMode.enuDomainMode Else If ReportsOption.Checked Then ADConnectionManager.EnumerationMode = mVariables.EnumerationMode.enuForestMode
+            If EnterpriseOption.Checked Then ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Else If ReportsOption.Checked Then ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration
             ' Settings are written before any validation, so they persist even when a later check
             ' exits and keeps the dialog open.
             mGlob.CheckandCreateDatabaseSettings(System.IO.Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml"), "MDB", False, "", "", ADConnectionManager.EnumerationMode, False, ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, "ShowAll", ADConnectionManager.IsADDomainControllers, ADConnectionManager.IsADServers, ADConnectionManager.IsADWorkstations, True)
 
-            If _currentProfile = HostInputSource.HostInputOptionFromNetwork Then
+            If _currentProfile = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
                 ' IIf evaluates both trees before choosing: index 0 checks tvwEnterprise, any
                 ' other index checks ReportTree.
                 If Not HasSharesNode(IIf(SelectedButtonIndex = 0, tvwEnterprise, ReportTree)) Then
@@ -50,8 +50,8 @@ Partial Public Class frmCompareShares
 
             If mGlob.GB_FullVersion = False Then
                 If gobjReportInfo.IsPermissionsReport = False Then
-                    If _currentProfile = HostInputSource.HostInputOptionFromNetwork Then
-                    ElseIf _currentProfile = HostInputSource.HostInputOptionFromScanProfile Then
+                    If _currentProfile = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
+                    ElseIf _currentProfile = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                         If cboScanProfiles.Items.Count > 0 Then
                             If cboScanProfiles.SelectedIndex > -1 Then
                                 If VB6.GetItemData(Me.cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1 Then
@@ -61,8 +61,8 @@ Partial Public Class frmCompareShares
                         End If
                     End If
                 Else
-                    If _currentProfile = HostInputSource.HostInputOptionFromNetwork Then
-                    ElseIf _currentProfile = HostInputSource.HostInputOptionFromScanProfile Then
+                    If _currentProfile = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
+                    ElseIf _currentProfile = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                         If cboScanProfiles.Items.Count > 0 Then
                             If cboScanProfiles.SelectedIndex > -1 Then
                                 If VB6.GetItemData(Me.cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1 Then
@@ -87,7 +87,7 @@ Partial Public Class frmCompareShares
                 End If
             End If
 
-            If _currentProfile = HostInputSource.HostInputOptionFromNetwork Then
+            If _currentProfile = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
                 If Not HasSharesNode(IIf(SelectedButtonIndex = 0, tvwEnterprise, ReportTree)) Then
                     If gobjReportInfo.AllowDomainSelection Then
                         MsgBox("Select a domain/server", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, mVariables.GStr_MsgCap)
@@ -104,12 +104,12 @@ Partial Public Class frmCompareShares
 
 
             If gobjReportInfo.IsDomainReport Then
-                If _currentProfile = HostInputSource.HostInputOptionFromNetwork Then
+                If _currentProfile = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
                     ' The trust check runs before anything is written, so a refusal leaves the
                     ' database untouched for this click.
                     If Not CheckTrustedDomains(Me.tvwApplyToReports, gobjReportInfo.IsDomainReport) Then Exit Sub
-                    AddHostsForDomainReportsInDB(Me.tvwApplyToReports, Me.tvwSelected, gobjReportInfo.IsStandardReport, _currentProfile, "", ComputerListType.spTypeUnknown)
-                ElseIf _currentProfile = HostInputSource.HostInputOptionFromScanProfile Then
+                    AddHostsForDomainReportsInDB(Me.tvwApplyToReports, Me.tvwSelected, gobjReportInfo.IsStandardReport, _currentProfile, "", NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown)
+                ElseIf _currentProfile = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                     If Not CanApplyScanProfile(Me.tvwApplyToReports, gobjReportInfo.IsDomainReport) Then Exit Sub
                     If cboScanProfiles.Items.Count > 0 Then
                         If cboScanProfiles.SelectedIndex > -1 Then
@@ -126,9 +126,9 @@ Partial Public Class frmCompareShares
                                 ' Only the Active Directory and SQL Server back ends apply a
                                 ' profile. Any other value leaves it unapplied but still closes
                                 ' with OK.
-                                If ADConnectionManager.BackEndDatabase = mVariables.BackEndDatabase.ActiveDirectory Then
+                                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                     ApplyScanProfileToSelectedReports(Me.tvwApplyToReports, _currentProfile, profileName, profileType)
-                                ElseIf ADConnectionManager.BackEndDatabase = mVariables.BackEndDatabase.SQLServer Then
+                                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                                     ApplyScanProfileToSelectedReportsSql(Me.tvwApplyToReports, _currentProfile, profileName, profileType)
                                 End If
                             End If
@@ -137,9 +137,9 @@ Partial Public Class frmCompareShares
                 End If
             Else
                 If gobjReportInfo.IsPermissionsReport = False Then
-                    If _currentProfile = HostInputSource.HostInputOptionFromNetwork Then
-                        AddHostsForServerReportsInDB(Me.tvwApplyToReports, Me.tvwSelected, gobjReportInfo.IsStandardReport, _currentProfile, "", ComputerListType.spTypeUnknown)
-                    ElseIf _currentProfile = HostInputSource.HostInputOptionFromScanProfile Then
+                    If _currentProfile = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
+                        AddHostsForServerReportsInDB(Me.tvwApplyToReports, Me.tvwSelected, gobjReportInfo.IsStandardReport, _currentProfile, "", NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown)
+                    ElseIf _currentProfile = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                         If cboScanProfiles.Items.Count > 0 Then
                             If cboScanProfiles.SelectedIndex > -1 Then
                                 If VB6.GetItemData(Me.cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1 Then
@@ -148,9 +148,9 @@ Partial Public Class frmCompareShares
                                         MsgBox("Unable to retrive profile type for " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(profileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, mVariables.GStr_MsgCap)
                                         Exit Sub
                                     End If
-                                    If ADConnectionManager.BackEndDatabase = mVariables.BackEndDatabase.ActiveDirectory Then
+                                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                         ApplyScanProfileToSelectedReports(Me.tvwApplyToReports, _currentProfile, profileName, profileType)
-                                    ElseIf ADConnectionManager.BackEndDatabase = mVariables.BackEndDatabase.SQLServer Then
+                                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                                         ApplyScanProfileToSelectedReportsSql(Me.tvwApplyToReports, _currentProfile, profileName, profileType)
                                     End If
                                 End If
@@ -162,7 +162,7 @@ Partial Public Class frmCompareShares
                     ' Otherwise they go to the single current report.
                     If gobjReportInfo.OperationMode = False Then
                         ' Any source other than a scan profile takes hosts from tvwSelected.
-                        If _currentProfile <> HostInputSource.HostInputOptionFromScanProfile Then
+                        If _currentProfile <> NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                             AddHostsForPermissionsReportsInDB(Me.tvwApplyToReports, Me.tvwSelected, gobjReportInfo.EnumObjectType)
                         ElseIf cboScanProfiles.Items.Count > 0 Then
                             If cboScanProfiles.SelectedIndex > -1 Then
@@ -217,7 +217,7 @@ Partial Public Class frmCompareShares
                                 End If
                             End If
                         End If
-                    ElseIf _currentProfile <> HostInputSource.HostInputOptionFromScanProfile Then
+                    ElseIf _currentProfile <> NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                         ' Search reports write under TempReportName, and all others write under
                         ' ReportName.
                         If gobjReportInfo.IsSearchReport Then

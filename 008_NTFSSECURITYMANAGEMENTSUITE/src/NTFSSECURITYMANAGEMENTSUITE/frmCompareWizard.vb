@@ -158,7 +158,7 @@ Public Class frmCompareWizard
         objSearchInfo.EnableApplyToOption = False
         objSearchInfo.OperationMode = True
         objSearchInfo.ReportName = mobjRSInfo.ReportKey
-        objSearchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.BulkScan
+        objSearchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
         frmCompareShares.gobjReportInfo = objSearchInfo
         Dim vDR As DialogResult = DialogResult.None
         vDR = frmCompareShares.ShowDialog
@@ -167,7 +167,7 @@ Public Class frmCompareWizard
             If frmCompareShares.SelectedButtonIndex = 0 Then
                 txtFolderPath.Text = frmCompareShares.tvwEnterprise.SelectedNode.Text
             Else
-                txtFolderPath.Text = frmCompareShares.ListView1.SelectedNode.Text
+                txtFolderPath.Text = frmCompareShares.ReportTree.SelectedNode.Text
             End If
         End If
         frmCompareShares = Nothing
@@ -409,9 +409,9 @@ Public Class frmCompareWizard
             If cmdCancel.Text = "&Finish" Then
                 mintWizardPage = mintTotalPages
 
-                LockWindowUpdate(Me.Handle.ToInt32)
+                NtfsSecurityReports.ReportHelpers.LockWindowUpdate(Me.Handle.ToInt32)
                 ' Passing False, which is 0, releases the lock taken on the line above.
-                LockWindowUpdate(False)
+                NtfsSecurityReports.ReportHelpers.LockWindowUpdate(False)
 
                 strSelectedReportKey = Replace(mobjRSInfo.ReportKey, "Report", "")
                 If CompareSharesRadio.Checked = True Then
@@ -777,7 +777,7 @@ Public Class frmCompareWizard
         objSearchInfo.EnableApplyToOption = False
         objSearchInfo.OperationMode = True
         objSearchInfo.ReportName = mobjRSInfo.ReportKey
-        objSearchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.BulkScan
+        objSearchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
         frmCompareShares.gobjReportInfo = objSearchInfo
         Dim vDR As DialogResult = DialogResult.None
         vDR = frmCompareShares.ShowDialog
@@ -785,7 +785,7 @@ Public Class frmCompareWizard
             If frmCompareShares.SelectedButtonIndex = 0 Then
                 txtBase.Text = frmCompareShares.tvwEnterprise.SelectedNode.Text
             Else
-                txtBase.Text = frmCompareShares.ListView1.SelectedNode.Text
+                txtBase.Text = frmCompareShares.ReportTree.SelectedNode.Text
             End If
         End If
         frmCompareShares = Nothing
@@ -799,7 +799,7 @@ Public Class frmCompareWizard
         objSearchInfo.EnableApplyToOption = False
         objSearchInfo.OperationMode = True
         objSearchInfo.ReportName = mobjRSInfo.ReportKey
-        objSearchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.BulkScan
+        objSearchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
         frmCompareShares.gobjReportInfo = objSearchInfo
         Dim vDR As DialogResult = DialogResult.None
         vDR = frmCompareShares.ShowDialog
@@ -807,7 +807,7 @@ Public Class frmCompareWizard
             If frmCompareShares.SelectedButtonIndex = 0 Then
                 CompareTextBox.Text = frmCompareShares.tvwEnterprise.SelectedNode.Text
             Else
-                CompareTextBox.Text = frmCompareShares.ListView1.SelectedNode.Text
+                CompareTextBox.Text = frmCompareShares.ReportTree.SelectedNode.Text
             End If
         End If
         frmCompareShares = Nothing
@@ -928,9 +928,9 @@ Public Class frmCompareWizard
         DeleteTableRows("tblCompareFolderLevels", strDB, "")
 
         con = CreateObject("ADODB.Connection")
-        If OpenConnection(con, strDB) Then
+        If NtfsSecurityReports.ReportHelpers.OpenConnection(con, strDB) Then
             rs = CreateObject("ADODB.Recordset")
-            result = OpenRecordSet(rs, "Select * from [tblCompareFolderLevels] where 1=2", con, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
+            result = NtfsSecurityReports.ReportHelpers.OpenRecordSet(rs, "Select * from [tblCompareFolderLevels] where 1=2", con, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
             If result Then
                 'Loop thru listview items and insert data
                 For i = 0 To objList.Items.Count - 1
@@ -970,10 +970,10 @@ Public Class frmCompareWizard
                     End If
                 Next
 
-                CloseRecordset(rs, True)
+                NtfsSecurityReports.ReportHelpers.CloseRecordset(rs, True)
             End If
 
-            CloseConnection(con)
+            NtfsSecurityReports.ReportHelpers.CloseConnection(con)
 
         End If
 
@@ -991,9 +991,9 @@ Public Class frmCompareWizard
         Dim bResult As Boolean = False
 
         If Not ISEmpty(strDb) And Not ISEmpty(strReportID) Then
-            ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & "CRtblFolderPermReportLevelOptions]", strDb, "[ReportID] = " & Quotes(strReportID))
+            NtfsSecurityReports.ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & "CRtblFolderPermReportLevelOptions]", strDb, "[ReportID] = " & Quotes(strReportID))
 
-            If OpenDBConnectionEx(conSQL, strDb) Then
+            If NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(conSQL, strDb) Then
                 bResult = OpenRecordsetEx(conSQL, rsSQL, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName() & "CRtblFolderPermReportLevelOptions] WHERE 1=2")
 
                 If bResult Then
@@ -1004,19 +1004,19 @@ Public Class frmCompareWizard
                     rsSQL("ExcludeInheritance") = iExculde
                     rsSQL("Include Sub-Folders") = iIncludeSub
                     rsSQL.Update()
-                    CloseRecordsetEx(rsSQL)
+                    NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(rsSQL)
                 End If
-                CloseDBConnectionEx(conSQL)
+                NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(conSQL)
             End If
         End If
 ' Normal flow also falls through into this cleanup, so the close helpers must tolerate an object
 ' that is already closed.
 ErrorHandler:
         If rsSQL IsNot Nothing Then
-            CloseRecordsetEx(rsSQL)
+            NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(rsSQL)
         End If
         If conSQL IsNot Nothing Then
-            CloseDBConnectionEx(conSQL)
+            NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(conSQL)
         End If
         Exit Sub
 ErrorHandler_Err:
@@ -1043,16 +1043,16 @@ ErrorHandler_Err:
 
                 'if It is an Access DB then Connect to Access Database using ADO and open recordset
                 conAccess = CreateObject("ADODB.Connection")
-                bResult = OpenConnection(conAccess, strDb)
+                bResult = NtfsSecurityReports.ReportHelpers.OpenConnection(conAccess, strDb)
             Else
-                ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & strTableName & "tblFolderPermReportLevelOptions]", strDb, "[ReportID] = " & Quotes(strReportID))
-                bResult = OpenDBConnectionEx(conAccess, strDb)
+                NtfsSecurityReports.ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & strTableName & "tblFolderPermReportLevelOptions]", strDb, "[ReportID] = " & Quotes(strReportID))
+                bResult = NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(conAccess, strDb)
             End If
 
             If bResult Then
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     rsAccess = CreateObject("ADODB.Recordset")
-                    bITemp = OpenRecordSet(rsAccess, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE 1=2", conAccess, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
+                    bITemp = NtfsSecurityReports.ReportHelpers.OpenRecordSet(rsAccess, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE 1=2", conAccess, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
                     bITemp = OpenRecordsetEx(conAccess, rsAccess, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName() & strTableName & "tblFolderPermReportLevelOptions] WHERE 1=2")
                 End If
@@ -1067,16 +1067,16 @@ ErrorHandler_Err:
                     rsAccess("Include Sub-Folders") = strIncludeSub
                     rsAccess.Update()
                     If ADConnectionManager.BackEndDatabase = 0 Then
-                        CloseRecordset(rsAccess, True)
+                        NtfsSecurityReports.ReportHelpers.CloseRecordset(rsAccess, True)
                     Else
-                        CloseRecordsetEx(rsAccess)
+                        NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(rsAccess)
                     End If
                 End If
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    CloseConnection(conAccess)
+                    NtfsSecurityReports.ReportHelpers.CloseConnection(conAccess)
                 Else
-                    CloseDBConnectionEx(conAccess)
+                    NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(conAccess)
                 End If
             End If
 
@@ -1085,16 +1085,16 @@ ErrorHandler_Err:
 ErrorHandler:
         If rsAccess IsNot Nothing Then
             If ADConnectionManager.BackEndDatabase = 0 Then
-                CloseRecordset(rsAccess, True)
+                NtfsSecurityReports.ReportHelpers.CloseRecordset(rsAccess, True)
             Else
-                CloseRecordsetEx(rsAccess)
+                NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(rsAccess)
             End If
         End If
         If conAccess IsNot Nothing Then
             If ADConnectionManager.BackEndDatabase = 0 Then
-                CloseConnection(conAccess)
+                NtfsSecurityReports.ReportHelpers.CloseConnection(conAccess)
             Else
-                CloseDBConnectionEx(conAccess)
+                NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(conAccess)
             End If
         End If
         Exit Sub
@@ -1123,9 +1123,9 @@ ErrorHandler_Err:
         strServerName = ""
         strDomainName = ""
         ''clear all values
-        ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & "CRtblCompareFolderLevels]", strDB, "")
+        NtfsSecurityReports.ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & "CRtblCompareFolderLevels]", strDB, "")
 
-        If OpenDBConnectionEx(conSQL, strDB) Then
+        If NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(conSQL, strDB) Then
             result = OpenRecordsetEx(conSQL, rsSQL, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "CRtblCompareFolderLevels] where 1=2")
             If result Then
                 For i = 0 To objList.Items.Count - 1
@@ -1157,11 +1157,11 @@ ErrorHandler_Err:
                     End If
                 Next
 
-                CloseRecordsetEx(rsSQL)
+                NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(rsSQL)
 
             End If
 
-            CloseDBConnectionEx(conSQL)
+            NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(conSQL)
 
         End If
 
@@ -1221,7 +1221,7 @@ ErrorHandler_Err:
         If intTotalShares > 0 Then
             mobjRSInfo.SharedFolderList = vShareName
             mobjRSInfo.IsDialogCancelled = False
-            LockWindowUpdate(False)
+            NtfsSecurityReports.ReportHelpers.LockWindowUpdate(False)
             Close()
         Else
             System.Windows.Forms.MessageBox.Show("Select atleast one shared Folder", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -1233,7 +1233,7 @@ ErrorHandler:
             vShareName = Nothing
         End If
         Cursor.Current = Cursors.Default
-        LockWindowUpdate(False)
+        NtfsSecurityReports.ReportHelpers.LockWindowUpdate(False)
         Exit Sub
 
 ErrorHandler_Err:

@@ -141,6 +141,19 @@ Partial Friend Class MainForm
                     objManagerReport.BringToFront()
                     objManagerReport.Collect(False)
                 End If
+            Case "Compare"
+                Dim objCompareInfo As New NTFSSECURITYMANAGEMENTSUITE.CompareReportInputs
+                Dim objCompareWizard As New NTFSSECURITYMANAGEMENTSUITE.frmCompareWizard
+                objCompareWizard.CRSelectionInfo = objCompareInfo
+                objCompareWizard.ShowDialog()
+                If Not objCompareInfo.IsDialogCancelled Then
+                    Dim objCompareReport As New NTFSSECURITYMANAGEMENTSUITE.frmCompareReports
+                    objCompareReport.CRSelectionInfo = objCompareInfo
+                    Me.IsMdiContainer = True
+                    objCompareReport.MdiParent = Me
+                    objCompareReport.Show()
+                    objCompareReport.Collect(False)
+                End If
             Case "AboutNTFSSecurityManagementSuite"
                 AboutNTFSSecurityManagementSuite()
             Case "Help"
