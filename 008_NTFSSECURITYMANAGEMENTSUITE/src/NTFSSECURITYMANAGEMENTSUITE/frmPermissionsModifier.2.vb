@@ -220,7 +220,7 @@ Partial Public Class frmPermissionsModifier
 		RightsGrid.Rows.Clear()
 L0:
 
-		NtfsSecurityReports.ReportHelpers.LockWindowUpdate(0)
+		NTFSSecurityManagementSuiteCommon.mGlob.LockWindowUpdate(0)
 		Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
 		Exit Sub
