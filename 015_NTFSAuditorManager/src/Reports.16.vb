@@ -76,7 +76,7 @@ Partial Public Class Reports
 
         strSharedFolderSDDL = String.Empty
 
-        gobj = dobj_datahandler
+        gobj = objDataHandler
 
         gobj.GGrid.ColumnCount = 0
 
@@ -121,7 +121,7 @@ Partial Public Class Reports
                                 ' The status table name is bracketed and carries the SQL tables
                                 ' name and the run's timestamp, so each timestamped run has its
                                 ' own status table.
-                                ZapSQLTable("[" & GetSQLTablesName() & dobj_datahandler.Gstr_TableTimeStamp & "tblStatus" & "]", GetSQLDBName(), "ReportName = " & Quotes(strReportID))
+                                ZapSQLTable("[" & GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblStatus" & "]", GetSQLDBName(), "ReportName = " & Quotes(strReportID))
 
                             Next
                         End If
@@ -159,7 +159,7 @@ Partial Public Class Reports
 
                     ' Only a StartTime of "C" after this call is acted on; it brings up the
                     ' refresh prompt below.
-                    Call GetBuiltinReportStatus(varDeleteOUDNs, strReportID, CStr(IIf(BackEndDatabase = 0, gobj.DbName("."), gobj.SingleSQLDbName("."))), StartTime, dobj_datahandler.Gstr_TableTaskName & dobj_datahandler.Gstr_TableTimeStamp)
+                    Call GetBuiltinReportStatus(varDeleteOUDNs, strReportID, CStr(IIf(BackEndDatabase = 0, gobj.DbName("."), gobj.SingleSQLDbName("."))), StartTime, objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp)
 
                     If blnIsShare Then
 
@@ -352,15 +352,15 @@ Partial Public Class Reports
 
             objReports.AppPath = GStr_AppPath
 
-            objReports.ConnectionMGRObject = dobj_ConnectionManager
+            objReports.ConnectionMGRObject = p10BaZ
 
-            objReports.ErrorLogFileName = dobj_datahandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+            objReports.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
 
             objReports.MainWindowHandle = PermissionsReportFolderNameWindowHandle
 
-            objReports.TimeStampName = dobj_datahandler.Gstr_TableTimeStamp
+            objReports.TimeStampName = objDataHandler.Gstr_TableTimeStamp
 
-            objReports.BRTaskName = dobj_datahandler.Gstr_TableTaskName
+            objReports.BRTaskName = objDataHandler.Gstr_TableTaskName
 
             objReports.ReportId = strReportID
 
@@ -435,7 +435,7 @@ Partial Public Class Reports
 
         End If
 
-        ' This only drops the local reference; dobj_datahandler keeps its object.
+        ' This only drops the local reference; objDataHandler keeps its object.
         gobj = Nothing
 
 VulnerabilitiesSharedFolderPermissions_Error:

@@ -79,6 +79,156 @@ Partial Public Class Reports
         End Try
     End Sub
 
+
+    ''' <summary>
+    ''' The first row of an options table whose ReportID is strReportID and, when strFolderPath is
+    ''' given, whose [Folder Path] is strFolderPath: in the Access file strDbName, or on SQL Server
+    ''' in the table carrying the tables prefix and the run's timestamp. Nothing when there is no
+    ''' such row or it can't be read. The caller closes objConnection (CloseOptionsRow).
+    ''' </summary>
+    Private Function OpenOptionsRow(ByVal strDbName As String, ByVal strTable As String, ByVal strReportID As String, ByVal strFolderPath As String, ByRef objConnection As Object) As Object
+        Dim objCommand As Object
+        Dim objRecordset As Object
+        objConnection = Nothing
+        Try
+            If ADConnectionManager.BackEndDatabase = 0 Then
+                If Not mGlob.OpenConnection(objConnection, strDbName) Then Return Nothing
+            Else
+                If Not mGlob.OpenDBConnectionEx(objConnection, strDbName) Then Return Nothing
+                strTable = ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & strTable
+            End If
+            objCommand = CreateObject("ADODB.Command")
+            objCommand.ActiveConnection = objConnection
+            objCommand.CommandText = "SELECT * FROM [" & strTable & "] WHERE [ReportID] = ?" & If(strFolderPath Is Nothing, "", " AND [Folder Path] = ?")
+            objCommand.Parameters.Append(objCommand.CreateParameter("ReportID", 200, 1, 50, strReportID))
+            If strFolderPath IsNot Nothing Then objCommand.Parameters.Append(objCommand.CreateParameter("FolderPath", 201, 1, 65535, strFolderPath))
+            objRecordset = objCommand.Execute()
+            If objRecordset.EOF Then Return Nothing
+            Return objRecordset
+        Catch ex As Exception
+            mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Auditor-modglob", "OpenOptionsRow")
+            Return Nothing
+        End Try
+    End Function
+
+    ''' <summary>A "Y"/"N", Yes/No or "True"/"False" column of an options row; empty counts as False.</summary>
+    Private Function OptionFlag(ByVal objRecordset As Object, ByVal strField As String) As Boolean
+        Dim varValue As Object = objRecordset(strField).Value
+        If IsDBNull(varValue) OrElse IsNothing(varValue) OrElse CStr(varValue) = "" Or CStr(varValue) = "N" Then Return False
+        If CStr(varValue) = "Y" Then Return True
+        Return CBool(varValue)
+    End Function
+
+    Private Sub CloseOptionsRow(ByRef objConnection As Object)
+        If objConnection Is Nothing Then Exit Sub
+        If ADConnectionManager.BackEndDatabase = 0 Then
+            mGlob.CloseConnection(objConnection)
+        Else
+            mGlob.CloseDBConnectionEx(objConnection)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The vulnerability report's file and member options ([Include Files], [Include Member] of
+    ''' tblFolderPermReportLevelOptions, "Y" or "N") for strReportID. Unchanged when not set.
+    ''' </summary>
+    Private Sub Enumerate_ParseFolder(ByVal strDbName As String, ByVal strReportID As String, ByRef blnIncludeFiles As Boolean, ByRef blnIncludeMember As Boolean)
+        Dim objConnection As Object = Nothing
+        Dim objRecordset As Object = OpenOptionsRow(strDbName, "tblFolderPermReportLevelOptions", strReportID, Nothing, objConnection)
+        If objRecordset IsNot Nothing Then
+            blnIncludeFiles = OptionFlag(objRecordset, "Include Files")
+            blnIncludeMember = OptionFlag(objRecordset, "Include Member")
+        End If
+        CloseOptionsRow(objConnection)
+    End Sub
+
+    ''' <summary>
+    ''' The chosen server or shared folder's row of tblSharedFoldersList: whether its sub-folders
+    ''' are included, its folder level, its domain and whether all the server's shares are
+    ''' enumerated (a server name rather than a UNC path).
+    ''' </summary>
+    Private Sub Shared_ParseDrivesInformation(ByVal varFolder As Object, ByVal strDbName As String, ByVal strReportID As String, ByRef blnIncludeSubFolders As Boolean, ByRef intFolderLevel As Short, ByRef strDomainName As String, ByRef blnIsShare As Boolean)
+        Dim objConnection As Object = Nothing
+        Dim objRecordset As Object = OpenOptionsRow(strDbName, "tblSharedFoldersList", strReportID, CStr(varFolder), objConnection)
+        blnIncludeSubFolders = False
+        intFolderLevel = 0
+        strDomainName = String.Empty
+        blnIsShare = False
+        If objRecordset IsNot Nothing Then
+            blnIncludeSubFolders = OptionFlag(objRecordset, "Include subFolders")
+            intFolderLevel = CShort(Val(objRecordset("Folder Level").Value & ""))
+            strDomainName = objRecordset("DomainName").Value & ""
+            blnIsShare = OptionFlag(objRecordset, "IsEnumerateShare")
+        End If
+        CloseOptionsRow(objConnection)
+    End Sub
+
+    ''' <summary>
+    ''' The chosen folder's sub-folder level options of tblVulnerabilitiesFolderLevels: up to,
+    ''' only on, after the level and leaf nodes ("True"/"False"), the level and its suffix.
+    ''' </summary>
+    Private Sub EnumerateFileDirectoryInfoGet(ByVal strDbName As String, ByVal strReportID As String, ByRef blnIncludeUpto As Boolean, ByRef blnIncludeOnlyOn As Boolean, ByRef blnIncludeAfter As Boolean, ByRef blnIncludeLeafNodes As Boolean, ByRef intSubFolderLevel As Short, ByRef strSuffixValue As String, ByVal varFolder As Object)
+        Dim objConnection As Object = Nothing
+        Dim objRecordset As Object = OpenOptionsRow(strDbName, "tblVulnerabilitiesFolderLevels", strReportID, CStr(varFolder), objConnection)
+        If objRecordset IsNot Nothing Then
+            blnIncludeUpto = OptionFlag(objRecordset, "Include Upto")
+            blnIncludeOnlyOn = OptionFlag(objRecordset, "Include OnlyOn")
+            blnIncludeAfter = OptionFlag(objRecordset, "Include After")
+            blnIncludeLeafNodes = OptionFlag(objRecordset, "Include LeafNodes")
+            intSubFolderLevel = CShort(Val(objRecordset("Sub-Folder Levels").Value & ""))
+            strSuffixValue = objRecordset("Suffix Value").Value & ""
+        End If
+        CloseOptionsRow(objConnection)
+    End Sub
+
+    ''' <summary>
+    ''' The status ("D" done, "C" canceled) and date of the last run of strReportID for the folder
+    ''' key strFolderPath, from tblStatus (on SQL Server [prefix + strResName + tblStatus]). Both
+    ''' are empty when there is none.
+    ''' </summary>
+    Private Sub GetBuiltinReportStatus(ByVal strFolderPath As String, ByVal strReportID As String, ByVal strReportDBName As String, ByRef strStatus As String, ByVal strResName As String, Optional ByRef ReportDate As String = "")
+        Dim objConnection As Object = Nothing
+        Dim objCommand As Object
+        Dim objRecordset As Object
+        Dim strTable As String = "tblStatus"
+        strStatus = String.Empty
+        ReportDate = String.Empty
+        Try
+            If ADConnectionManager.BackEndDatabase = 0 Then
+                If Not mGlob.OpenConnection(objConnection, strReportDBName) Then Exit Sub
+            Else
+                If Not mGlob.OpenDBConnectionEx(objConnection, strReportDBName) Then Exit Sub
+                strTable = ADConnectionManager.GetSQLTablesName() & strResName & "tblStatus"
+            End If
+            objCommand = CreateObject("ADODB.Command")
+            objCommand.ActiveConnection = objConnection
+            objCommand.CommandText = "Select [ReportStatus],[ReportDate] from [" & strTable & "] where [ReportName]=? and [Folder Path]=?"
+            objCommand.Parameters.Append(objCommand.CreateParameter("ReportName", 200, 1, 255, strReportID))
+            objCommand.Parameters.Append(objCommand.CreateParameter("FolderPath", 201, 1, 65535, strFolderPath))
+            objRecordset = objCommand.Execute()
+            If Not objRecordset.EOF Then
+                strStatus = objRecordset("ReportStatus").Value & ""
+                ReportDate = objRecordset("ReportDate").Value & ""
+            End If
+        Catch ex As Exception
+            mGlob.WriteToLog(Err.Number, Err.Description, "modglob", "GetBuiltinReportStatus")
+        Finally
+            CloseOptionsRow(objConnection)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Marks the start of a run: a done status row dated now for each chosen folder (the
+    ''' trailing empty slot skipped), as SetReportStatus writes them.
+    ''' </summary>
+    Private Sub InsertTimeStampTable(ByVal strReportID As String, ByVal varFolders() As Object, ByVal strDbName As String)
+        Dim strNow As String = Now.ToString()
+        For Each varFolder As Object In varFolders
+            If Not IsNothing(varFolder) AndAlso Trim(CStr(varFolder)) <> "" Then
+                SetReportStatus(varFolder, strReportID, strDbName, , strNow)
+            End If
+        Next
+    End Sub
 End Class
 
 ''' <summary>
