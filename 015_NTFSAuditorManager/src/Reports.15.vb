@@ -89,10 +89,10 @@ Partial Public Class Reports
             If Not IsNothing(AuditReportInfoSelection) AndAlso AuditReportInfoSelection.ShareWrapper.Count > 0 Then
                 ' Called once before the loop, so blnPreviousScan holds the same value for every
                 ' share and every status string.
-                GetArrData_AuditReport(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), reportID, blnPreviousScan, blnNTFSAuditManagerPermissions, False, False, False, True, False)
+                GetReportSelectionOptions(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), reportID, blnPreviousScan, blnNTFSAuditManagerPermissions, False, False, False, True, False)
                 For Each objShareWrapper As NTFSSecurityManagementSuiteCommon.ShareFolderWrapper In AuditReportInfoSelection.ShareWrapper
                     If Trim(objShareWrapper.ShareName) <> "" Then
-                        ScanPath(objShareWrapper.ShareName, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), reportID, blnPermScanned, intStatus, objShareWrapper.DomainName, blnDefaultORG)
+                        Shared_ParseDrivesInformation(objShareWrapper.ShareName, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), reportID, blnPermScanned, intStatus, objShareWrapper.DomainName, blnDefaultORG)
                         ' Five pipe-separated fields: share, scanned flag, status, previous-scan
                         ' flag, default flag. For example "\\srv\data|True|1|False|False".
                         strPermissions = objShareWrapper.ShareName & "|" & blnPermScanned & "|" & intStatus & "|" & blnPreviousScan & "|" & blnDefaultORG
@@ -209,7 +209,7 @@ Partial Public Class Reports
                 ' least two entries.
                 strPermissionReports = CopyArray(Me.Tables)
 
-                GatherScanResult(reportID, arrSharedFolderNames, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")))
+                InsertTimeStampTable(reportID, arrSharedFolderNames, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")))
                 ' The report object is built only when both flags are set. Otherwise, only scan
                 ' results are gathered and statuses written.
                 If IsSearchReport And IsAuditReport Then

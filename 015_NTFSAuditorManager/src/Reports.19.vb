@@ -139,9 +139,9 @@ Partial Public Class Reports
                         ' This call and the next one come before the key is built. The key and
                         ' every row below read GBln_ControlFlag, GI_AclId, GStr_DomainName and
                         ' GBln_IncludeMember as they stand after these calls.
-                        ReportoftheDayDetails(DBFileNameArray(GI), IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_ControlFlag, GI_AclId, GStr_DomainName, GBln_IncludeMember)
+                        Shared_ParseDrivesInformation(DBFileNameArray(GI), IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_ControlFlag, GI_AclId, GStr_DomainName, GBln_IncludeMember)
 
-                        RefreshReportSelectionCriteria(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_UserNameFilter, GBln_SharePermission, GBln_ExcludeInheritance, GBln_ExcludeAdministrative, GI_AclId, GStr_AclProtocol, DBFileNameArray(GI))
+                        EnumerateFileDirectoryInfoGet(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_UserNameFilter, GBln_SharePermission, GBln_ExcludeInheritance, GBln_ExcludeAdministrative, GI_AclId, GStr_AclProtocol, DBFileNameArray(GI))
 
                         ' The section key has the form
                         ' name|ControlFlag|AclId|IncludeShares|IncludeMember, with Booleans
@@ -211,7 +211,7 @@ Partial Public Class Reports
                                     GArr_AclProtocol(GI_RowFilter - 1) = GStr_AclProtocol
                                 ElseIf GI_DRV = DialogResult.No And WndHandle > 0 Then
                                     ' Leaving here discards the rows already built for earlier
-                                    ' entries. PermReportComboBox is not updated, and nothing is
+                                    ' entries. dobj_SharedFoldersArray is not updated, and nothing is
                                     ' collected or exported in this run.
                                     Exit Function ' Do not reload data from the storage.
                                 Else
@@ -266,9 +266,9 @@ Partial Public Class Reports
                                 GArr_AclProtocol(GI_RowFilter - 1) = GStr_AclProtocol
                             ElseIf GI_DRV = DialogResult.No And WndHandle > 0 Then
                                 ' This path stores the caller's raw selection array in
-                                ' PermReportComboBox before leaving. The member path above leaves
+                                ' dobj_SharedFoldersArray before leaving. The member path above leaves
                                 ' it unchanged.
-                                PermReportComboBox = DBFileNameArray
+                                dobj_SharedFoldersArray = DBFileNameArray
                                 Exit Function ' Do not reload data from the storage.
                             Else
                                 GI_RowFilter = GI_RowFilter + 1
@@ -299,7 +299,7 @@ Partial Public Class Reports
             End If
 
             ' This is assigned even when no rows were built, in which case it becomes Nothing.
-            PermReportComboBox = ReportDetails ' Storing the selected options in the stored memory.
+            dobj_SharedFoldersArray = ReportDetails ' Storing the selected options in the stored memory.
 
             ' When no row was built, nothing is collected or exported. This covers an empty
             ' selection and one whose entries are all blank.
@@ -352,7 +352,7 @@ Partial Public Class Reports
                 End If
 
                 ' This runs before any collector, so it happens even if a collector below throws.
-                UpdateReportDetails(GStr_ReportID, ReportDetails, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")))
+                InsertTimeStampTable(GStr_ReportID, ReportDetails, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")))
 
                 If ObjectType = ObjectTypeEnum.ObjectTypeFolders Then
 
@@ -367,7 +367,7 @@ Partial Public Class Reports
                                    Or GStr_ReportID = "Report226" Or GStr_ReportID = "Report216" Or GStr_ReportID = "Report217" Or GStr_ReportID = "Report218" Or GStr_ReportID = "Report219" Then
                         objBuiltinReports = New NTFSAuditorDataCom.BuiltinReports
                         objBuiltinReports.AppPath = GStr_AppPath
-                        objBuiltinReports.ConnectionMGRObject = ConnectionManagerObject
+                        objBuiltinReports.ConnectionMGRObject = p10BaZ
                         objBuiltinReports.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                         objBuiltinReports.MainWindowHandle = PermissionsReportFolderNameWindowHandle
                         objBuiltinReports.TimeStampName = objDataHandler.Gstr_TableTimeStamp
@@ -435,7 +435,7 @@ Partial Public Class Reports
                         objBuiltinReports = New NTFSAuditorDataCom.BuiltinReports
                         objBuiltinReports.AppPath = GStr_AppPath
                         objBuiltinReports.ReportId = GStr_ReportID
-                        objBuiltinReports.ConnectionMGRObject = ConnectionManagerObject
+                        objBuiltinReports.ConnectionMGRObject = p10BaZ
                         objBuiltinReports.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                         objBuiltinReports.MainWindowHandle = PermissionsReportFolderNameWindowHandle
                         objBuiltinReports.IncludeErrorDetails = IncludeErrorDetails
@@ -487,25 +487,25 @@ Partial Public Class Reports
                         ' therefore ends with the same value.
                         GStr_ReportSection = ReportDetails(GI_Counter) & "|" & GArr_ControlFlag(GI_Counter) & "|" & AclId(GI_Counter) & "|" & GBln_IncludeShares & "|" & GBln_IncludeMember
 
-                        If Not PermissionsReportProgressBar Is Nothing Then
-                            GStr_ProgressText = PermissionsReportProgressBar.Text
+                        If Not cm Is Nothing Then
+                            GStr_ProgressText = cm.Text
                         End If
 
                         ' On this path only the first non-blank row is exported, with the progress
                         ' bar text passed through, and the loop then stops. On the other path
                         ' every row is exported with "D".
-                        If (Not PermissionsReportProgressBar Is Nothing) AndAlso PermissionsReportProgressBar.Text <> "" Then 'True condition comes for the Agent Direct call.
+                        If (Not cm Is Nothing) AndAlso cm.Text <> "" Then 'True condition comes for the Agent Direct call.
                             Dim GDt_CallTime As DateTime = DateTime.Now
                             ' The stamp uses a 12-hour clock with an AM/PM designator. The month
                             ' abbreviation and the designator come from the current culture, so
                             ' the text changes with regional settings.
                             Dim GStr_CallDateTime As String = GDt_CallTime.ToString("dd MMM, yyyy hh:mm:ss tt")
-                            ExportData(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), PermissionsReportProgressBar.Text, CurrentWindowHandle, GStr_CallDateTime)
+                            UpdateStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), cm.Text, CurrentWindowHandle, GStr_CallDateTime)
                             Exit For
                         Else
                             Dim GDt_CallTime As DateTime = DateTime.Now
                             Dim GStr_CallDateTime As String = GDt_CallTime.ToString("dd MMM, yyyy hh:mm:ss tt")
-                            ExportData(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, GStr_CallDateTime) 'If the call is from report studio.
+                            UpdateStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, GStr_CallDateTime) 'If the call is from report studio.
                         End If
                     End If
                 Next
@@ -603,9 +603,9 @@ Partial Public Class Reports
 
                     For GI = 0 To UBound(DBFileNameArray)
                         If Trim(DBFileNameArray(GI)) <> "" Then
-                            ReportoftheDayDetails(DBFileNameArray(GI), IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_ControlFlag, GI_AclId, GStr_DomainName, GBln_IncludeMember)
+                            Shared_ParseDrivesInformation(DBFileNameArray(GI), IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_ControlFlag, GI_AclId, GStr_DomainName, GBln_IncludeMember)
 
-                            RefreshReportSelectionCriteria(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_UserNameFilter, GBln_SharePermission, GBln_ExcludeInheritance, GBln_ExcludeAdministrative, GI_AclId, GStr_AclProtocol, DBFileNameArray(GI))
+                            EnumerateFileDirectoryInfoGet(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_UserNameFilter, GBln_SharePermission, GBln_ExcludeInheritance, GBln_ExcludeAdministrative, GI_AclId, GStr_AclProtocol, DBFileNameArray(GI))
 
                             GStr_ReportSection = DBFileNameArray(GI) & "|" & GBln_ControlFlag & "|" & GI_AclId & "|" & GBln_IncludeShares & "|" & GBln_IncludeMember
                             ' Status is looked up in the Power Search table, which matches the
@@ -644,7 +644,7 @@ Partial Public Class Reports
                                     ElseIf GI_DRV = DialogResult.No Then
                                         ' Leaving here runs the Finally block but skips collection
                                         ' and export for every row gathered so far.
-                                        ' PermReportComboBox is not updated.
+                                        ' dobj_SharedFoldersArray is not updated.
                                         Exit Function ' Do not reload data from the storage.
                                     Else
                                         GI_RowFilter = GI_RowFilter + 1
@@ -721,7 +721,7 @@ Partial Public Class Reports
                     Next
                 End If
 
-                PermReportComboBox = ReportDetails ' Storing the selected options in the stored memory.
+                dobj_SharedFoldersArray = ReportDetails ' Storing the selected options in the stored memory.
 
                 ' Without rows, no collector runs and nothing is exported. The Finally block still
                 ' clears the arrays.
@@ -755,7 +755,7 @@ Partial Public Class Reports
                         End If
                     End If
 
-                    UpdateReportDetails(GStr_ReportID, ReportDetails, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")))
+                    InsertTimeStampTable(GStr_ReportID, ReportDetails, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")))
 
                     If ObjectType = ObjectTypeEnum.ObjectTypeFolders Then
 
@@ -770,7 +770,7 @@ Partial Public Class Reports
                             ' only the search strings and the interactive state.
                             objBuiltinReports.AppPath = GStr_AppPath
                             objBuiltinReports.ReportId = GStr_ReportID
-                            objBuiltinReports.ConnectionMGRObject = ConnectionManagerObject
+                            objBuiltinReports.ConnectionMGRObject = p10BaZ
                             objBuiltinReports.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                             objBuiltinReports.MainWindowHandle = PermissionsReportFolderNameWindowHandle
                             objBuiltinReports.SelectedAceTypes = SelectedAceTypes
@@ -850,7 +850,7 @@ Partial Public Class Reports
                             objBuiltinReports = New NTFSAuditorDataCom.BuiltinReports
                             objBuiltinReports.AppPath = GStr_AppPath
                             objBuiltinReports.ReportId = GStr_ReportID
-                            objBuiltinReports.ConnectionMGRObject = ConnectionManagerObject
+                            objBuiltinReports.ConnectionMGRObject = p10BaZ
                             objBuiltinReports.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                             objBuiltinReports.MainWindowHandle = PermissionsReportFolderNameWindowHandle
 
@@ -886,19 +886,19 @@ Partial Public Class Reports
                             ' exported here where the status key is "Data|True|3|False|False".
                             GStr_ReportSection = ReportDetails(GI_Counter) & "|" & GArr_ControlFlag(GI_Counter) & "|" & AclId(GI_Counter) & "|" & GBln_IncludeShares
 
-                            If Not PermissionsReportProgressBar Is Nothing Then
-                                GStr_ProgressText = PermissionsReportProgressBar.Text
+                            If Not cm Is Nothing Then
+                                GStr_ProgressText = cm.Text
                             End If
 
-                            If (Not PermissionsReportProgressBar Is Nothing) AndAlso PermissionsReportProgressBar.Text <> "" Then 'True condition comes for the Agent Direct call.
+                            If (Not cm Is Nothing) AndAlso cm.Text <> "" Then 'True condition comes for the Agent Direct call.
                                 Dim GDt_CallTime As DateTime = DateTime.Now
                                 Dim GStr_CallDateTime As String = GDt_CallTime.ToString("dd MMM, yyyy hh:mm:ss tt")
-                                ExportData(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), PermissionsReportProgressBar.Text, CurrentWindowHandle, GStr_CallDateTime)
+                                UpdateStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), cm.Text, CurrentWindowHandle, GStr_CallDateTime)
                                 Exit For
                             Else
                                 Dim GDt_CallTime As DateTime = DateTime.Now
                                 Dim GStr_CallDateTime As String = GDt_CallTime.ToString("dd MMM, yyyy hh:mm:ss tt")
-                                ExportData(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, GStr_CallDateTime) 'If the call is from report studio.
+                                UpdateStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, GStr_CallDateTime) 'If the call is from report studio.
                             End If
                         End If
                     Next
@@ -1007,9 +1007,9 @@ Partial Public Class Reports
 
                     For Each objShare As ShareFolderWrapper In AuditReportInfoSelection.ShareWrapper
                         If Trim(objShare.ShareName) <> "" Then
-                            ReportoftheDayDetails(objShare.ShareName, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_ControlFlag, GI_AclId, objShare.DomainName, GBln_IncludeMember)
+                            Shared_ParseDrivesInformation(objShare.ShareName, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_ControlFlag, GI_AclId, objShare.DomainName, GBln_IncludeMember)
 
-                            RefreshReportSelectionCriteria(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_UserNameFilter, GBln_SharePermission, GBln_ExcludeInheritance, GBln_ExcludeAdministrative, GI_AclId, GStr_AclProtocol, objShare.ShareName)
+                            EnumerateFileDirectoryInfoGet(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_UserNameFilter, GBln_SharePermission, GBln_ExcludeInheritance, GBln_ExcludeAdministrative, GI_AclId, GStr_AclProtocol, objShare.ShareName)
 
                             GStr_ReportSection = objShare.ShareName & "|" & GBln_ControlFlag & "|" & GI_AclId & "|" & GBln_IncludeShares & "|" & GBln_IncludeMember
                             GetBuiltinReportStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportStatus, .GetTableResName("Power Search"))
@@ -1124,7 +1124,7 @@ Partial Public Class Reports
                     Next
                 End If
 
-                PermReportComboBox = ReportDetails ' Storing the selected options in the stored memory.
+                dobj_SharedFoldersArray = ReportDetails ' Storing the selected options in the stored memory.
 
                 ' Without rows, no collector runs and nothing is exported. The Finally block still
                 ' clears the arrays.
@@ -1133,7 +1133,7 @@ Partial Public Class Reports
                     ' least two names.
                     GArr_Tables = VB6.Support.CopyArray(Tables)
 
-                    UpdateReportDetails(GStr_ReportID, ReportDetails, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")))
+                    InsertTimeStampTable(GStr_ReportID, ReportDetails, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")))
 
                     If IsSearchReport And IsAuditReport Then
                         If WndHandle <> 0 Then
@@ -1154,7 +1154,7 @@ Partial Public Class Reports
                         AdvancedPermissions = AuditReportInfoSelection.Permissions
                         objBuiltinReports.AppPath = GStr_AppPath
                         objBuiltinReports.ReportId = GStr_ReportID
-                        objBuiltinReports.ConnectionMGRObject = ConnectionManagerObject
+                        objBuiltinReports.ConnectionMGRObject = p10BaZ
                         objBuiltinReports.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                         objBuiltinReports.MainWindowHandle = PermissionsReportFolderNameWindowHandle
                         objBuiltinReports.ReportName = ReportName
@@ -1179,19 +1179,19 @@ Partial Public Class Reports
                             ' the status key above has five.
                             GStr_ReportSection = ReportDetails(GI_Counter) & "|" & GArr_ControlFlag(GI_Counter) & "|" & AclId(GI_Counter) & "|" & GBln_IncludeShares
 
-                            If Not PermissionsReportProgressBar Is Nothing Then
-                                GStr_ProgressText = PermissionsReportProgressBar.Text
+                            If Not cm Is Nothing Then
+                                GStr_ProgressText = cm.Text
                             End If
 
-                            If (Not PermissionsReportProgressBar Is Nothing) AndAlso PermissionsReportProgressBar.Text <> "" Then 'True condition comes for the Agent Direct call.
+                            If (Not cm Is Nothing) AndAlso cm.Text <> "" Then 'True condition comes for the Agent Direct call.
                                 Dim GDt_CallTime As DateTime = DateTime.Now
                                 Dim GStr_CallDateTime As String = GDt_CallTime.ToString("dd MMM, yyyy hh:mm:ss tt")
-                                ExportData(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), PermissionsReportProgressBar.Text, CurrentWindowHandle, GStr_CallDateTime)
+                                UpdateStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), cm.Text, CurrentWindowHandle, GStr_CallDateTime)
                                 Exit For
                             Else
                                 Dim GDt_CallTime As DateTime = DateTime.Now
                                 Dim GStr_CallDateTime As String = GDt_CallTime.ToString("dd MMM, yyyy hh:mm:ss tt")
-                                ExportData(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, GStr_CallDateTime) 'If the call is from report studio.
+                                UpdateStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, GStr_CallDateTime) 'If the call is from report studio.
                             End If
                         End If
                     Next

@@ -111,9 +111,17 @@ Partial Public Class Reports
         End Try
     End Function
 
-    ''' <summary>A "Y"/"N", Yes/No or "True"/"False" column of an options row; empty counts as False.</summary>
+    ''' <summary>
+    ''' A "Y"/"N", Yes/No or "True"/"False" column of an options row; empty, or a column this
+    ''' module's table lacks, counts as False.
+    ''' </summary>
     Private Function OptionFlag(ByVal objRecordset As Object, ByVal strField As String) As Boolean
-        Dim varValue As Object = objRecordset(strField).Value
+        Dim varValue As Object
+        Try
+            varValue = objRecordset(strField).Value
+        Catch ex As Exception
+            Return False
+        End Try
         If IsDBNull(varValue) OrElse IsNothing(varValue) OrElse CStr(varValue) = "" Or CStr(varValue) = "N" Then Return False
         If CStr(varValue) = "Y" Then Return True
         Return CBool(varValue)
@@ -145,31 +153,33 @@ Partial Public Class Reports
     ''' <summary>
     ''' The chosen server or shared folder's row of tblSharedFoldersList: whether its sub-folders
     ''' are included, its folder level, its domain and whether all the server's shares are
-    ''' enumerated (a server name rather than a UNC path).
+    ''' enumerated (a server name rather than a UNC path). The domain stays as given when the row
+    ''' names none.
     ''' </summary>
     Private Sub Shared_ParseDrivesInformation(ByVal varFolder As Object, ByVal strDbName As String, ByVal strReportID As String, ByRef blnIncludeSubFolders As Boolean, ByRef intFolderLevel As Short, ByRef strDomainName As String, ByRef blnIsShare As Boolean)
         Dim objConnection As Object = Nothing
         Dim objRecordset As Object = OpenOptionsRow(strDbName, "tblSharedFoldersList", strReportID, CStr(varFolder), objConnection)
         blnIncludeSubFolders = False
         intFolderLevel = 0
-        strDomainName = String.Empty
         blnIsShare = False
         If objRecordset IsNot Nothing Then
             blnIncludeSubFolders = OptionFlag(objRecordset, "Include subFolders")
             intFolderLevel = CShort(Val(objRecordset("Folder Level").Value & ""))
-            strDomainName = objRecordset("DomainName").Value & ""
+            If objRecordset("DomainName").Value & "" <> "" Then strDomainName = objRecordset("DomainName").Value & ""
             blnIsShare = OptionFlag(objRecordset, "IsEnumerateShare")
         End If
         CloseOptionsRow(objConnection)
     End Sub
 
     ''' <summary>
-    ''' The chosen folder's sub-folder level options of tblVulnerabilitiesFolderLevels: up to,
-    ''' only on, after the level and leaf nodes ("True"/"False"), the level and its suffix.
+    ''' The chosen folder's sub-folder level options: up to, only on, after the level and leaf
+    ''' nodes ("True"/"False"), the level and its suffix. The security-vulnerability reports
+    ''' (231-240) keep them in tblVulnerabilitiesFolderLevels, the permission and search reports
+    ''' in tblFolderLevelsBR.
     ''' </summary>
     Private Sub EnumerateFileDirectoryInfoGet(ByVal strDbName As String, ByVal strReportID As String, ByRef blnIncludeUpto As Boolean, ByRef blnIncludeOnlyOn As Boolean, ByRef blnIncludeAfter As Boolean, ByRef blnIncludeLeafNodes As Boolean, ByRef intSubFolderLevel As Short, ByRef strSuffixValue As String, ByVal varFolder As Object)
         Dim objConnection As Object = Nothing
-        Dim objRecordset As Object = OpenOptionsRow(strDbName, "tblVulnerabilitiesFolderLevels", strReportID, CStr(varFolder), objConnection)
+        Dim objRecordset As Object = OpenOptionsRow(strDbName, If(Val(Replace(strReportID, "Report", "")) >= 231 And Val(Replace(strReportID, "Report", "")) <= 240, "tblVulnerabilitiesFolderLevels", "tblFolderLevelsBR"), strReportID, CStr(varFolder), objConnection)
         If objRecordset IsNot Nothing Then
             blnIncludeUpto = OptionFlag(objRecordset, "Include Upto")
             blnIncludeOnlyOn = OptionFlag(objRecordset, "Include OnlyOn")
@@ -228,6 +238,57 @@ Partial Public Class Reports
                 SetReportStatus(varFolder, strReportID, strDbName, , strNow)
             End If
         Next
+    End Sub
+
+    ''' <summary>
+    ''' The report's stored options for strReportID (tblFolderPermReportLevelOptions, "Y"/"N"):
+    ''' hide identical permissions, include files, membership, SIDs and members. A column the
+    ''' module's table lacks leaves the option False; the further flags callers pass have no
+    ''' column in this version's table and are not read.
+    ''' </summary>
+    Private Sub GetReportSelectionOptions(ByVal strDbName As String, ByVal strReportID As String, ByRef blnHideIdenticalPermissions As Boolean, ByRef blnIncludeFiles As Boolean, ByRef blnIncludeMembership As Boolean, ByRef blnIncludeSID As Boolean, ByRef blnIncludeMember As Boolean, ByVal ParamArray varOtherOptions() As Object)
+        Dim objConnection As Object = Nothing
+        Dim objRecordset As Object = OpenOptionsRow(strDbName, "tblFolderPermReportLevelOptions", strReportID, Nothing, objConnection)
+        blnHideIdenticalPermissions = False
+        If objRecordset IsNot Nothing Then
+            blnHideIdenticalPermissions = OptionFlag(objRecordset, "Hide Identical Permissions")
+            blnIncludeFiles = OptionFlag(objRecordset, "Include Files")
+            blnIncludeMembership = OptionFlag(objRecordset, "Include Membership")
+            blnIncludeSID = OptionFlag(objRecordset, "Include SID")
+            blnIncludeMember = OptionFlag(objRecordset, "Include Member")
+        End If
+        CloseOptionsRow(objConnection)
+    End Sub
+
+    ''' <summary>
+    ''' Writes the status row of one scanned folder key: status ("D" done, or the text the caller
+    ''' shows), the report window's handle and the date (on SQL Server in the run's tblstatus).
+    ''' </summary>
+    Private Sub UpdateStatus(ByVal strFolderPath As String, ByVal strReportName As String, ByVal strDbName As String, ByVal strReportStatus As String, ByVal strWindowHandle As String, ByVal strReportDate As String)
+        Dim objConnection As Object = Nothing
+        Dim objCommand As Object
+        Dim strTable As String = "tblstatus"
+        Try
+            If ADConnectionManager.BackEndDatabase = 0 Then
+                If Not mGlob.OpenConnection(objConnection, strDbName) Then Exit Sub
+            Else
+                If Not mGlob.OpenDBConnectionEx(objConnection, strDbName) Then Exit Sub
+                strTable = ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblstatus"
+            End If
+            objCommand = CreateObject("ADODB.Command")
+            objCommand.ActiveConnection = objConnection
+            objCommand.CommandText = "insert into [" & strTable & "] ([Folder Path], [ReportName], [ReportStatus],[CurrentWindowHandle],[ReportDate]) values (?, ?, ?, ?, ?)"
+            objCommand.Parameters.Append(objCommand.CreateParameter("FolderPath", 201, 1, 65535, strFolderPath))
+            objCommand.Parameters.Append(objCommand.CreateParameter("ReportName", 200, 1, 255, strReportName))
+            objCommand.Parameters.Append(objCommand.CreateParameter("ReportStatus", 200, 1, 2, strReportStatus))
+            objCommand.Parameters.Append(objCommand.CreateParameter("CurrentWindowHandle", 200, 1, 255, strWindowHandle))
+            objCommand.Parameters.Append(objCommand.CreateParameter("ReportDate", 200, 1, 100, strReportDate))
+            objCommand.Execute()
+        Catch ex As Exception
+            mGlob.WriteToLog(Err.Number, Err.Description, "Reports", "UpdateStatus")
+        Finally
+            CloseOptionsRow(objConnection)
+        End Try
     End Sub
 End Class
 
