@@ -24,7 +24,7 @@ Partial Public Class BuiltinReports
     ''' Declared as Object, so DACParse is bound at run time; a missing or mismatched member fails
     ''' only when it is called.
     ''' </summary>
-    Private objDACParser As Object
+    Private objDACParser As Object = New o7z1s
 
 #Region "DAC Policies and Rules"
 
@@ -47,7 +47,7 @@ Partial Public Class BuiltinReports
     Public Sub GetDACpoliciesandRules(ByRef strReportID As String, ByRef WndHandle As Integer, ByVal strTablename1 As String, ByVal strTablename2 As String, Optional ByRef varDomains As Object = Nothing, Optional ByRef varServers As Object = Nothing, Optional ByRef varDomainUserName As Object = Nothing, Optional ByRef varDomainPassword As Object = Nothing, Optional ByRef varServerUserName As Object = Nothing, Optional ByRef varServerPassword As Object = Nothing)
 
         Dim blnDomainctrlCanceled As Boolean
-        Dim objConnectionStatus As ConMGRConnectionStatus
+        Dim objConnectionStatus As mVariables.ConMGRConnectionStatusEnum
         Dim intCount As Short
         Dim objxrObj As Object
         Dim arrSubdomains() As String
@@ -76,7 +76,7 @@ Partial Public Class BuiltinReports
 
         DatabaseName = "NTFSSABR.ark"
 
-        LogEntry("", "", "Finding domain controller. Please wait", False, False)
+        ShowDetailedProgressTrack("", "", "Finding domain controller. Please wait", False, False)
 
         Try
             If ((Not IsNothing(varServers)) And IsArray(varServers)) Then
@@ -133,12 +133,12 @@ Partial Public Class BuiltinReports
                                             ' domain replace those from
                                             ' GetUserNamePasswordForDomain.
                                             If (xObjConMGR.GetConnectionObject(AssignedDomainName, conObject) = True) Then
-                                                strPDCEMULUsername = conObject.GetInfo((ConMGRProperty.ConMGRPropertyUserName))
-                                                strPDCEMULPassword = conObject.GetInfo(ConMGRProperty.ConMGRPropertyPassword)
+                                                strPDCEMULUsername = conObject.GetInfo((mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName))
+                                                strPDCEMULPassword = conObject.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                                                 conObject = Nothing
                                             End If
 
-                                            If (Not (conStatus = ConMGRProperty.ConMGRPropertyLoginCanceled)) Then
+                                            If (Not (conStatus = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled)) Then
                                                 blnCanceled = ConnectToComputer(xObjConMGR, AssignedDomainName, AssignedDomainController, "root\cimv2", strPDCEMULUsername, strPDCEMULPassword, objConnection, blnServerctrlCanceled, MainWindowHandle, objConnectionStatus, blnDomainctrlCanceled, objConnectObject, blnLocalDomain)
 
                                                 ' After a cancelled domain controller prompt, the
@@ -147,8 +147,8 @@ Partial Public Class BuiltinReports
                                                 If (blnDomainctrlCanceled = True) Then
 
                                                     If (xObjConMGR.GetConnectionObject(AssignedDomainName, objConnectAsInfo) = True) Then
-                                                        strPDCEMULUsername = objConnectAsInfo.GetInfo((ConMGRProperty.ConMGRPropertyUserName))
-                                                        strPDCEMULPassword = objConnectAsInfo.GetInfo(ConMGRProperty.ConMGRPropertyPassword)
+                                                        strPDCEMULUsername = objConnectAsInfo.GetInfo((mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName))
+                                                        strPDCEMULPassword = objConnectAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                                                         objConnectAsInfo = Nothing
                                                     End If
 
@@ -165,7 +165,7 @@ Partial Public Class BuiltinReports
 
                                     ' Enumeration runs whether the connection was made or
                                     ' cancelled; blnCanceled is not checked.
-                                    LogEntry("", "", "Enumerating the DAC Policy", False, False)
+                                    ShowDetailedProgressTrack("", "", "Enumerating the DAC Policy", False, False)
                                     colAvailableCapsBuffer = ccCAPSRules.GetallavailableCAP(AssignedDomainController)
                                     colAvailableCartBuffer = ccCAPSRules.GetallAvailableCARwithpermissions(AssignedDomainController)
 
@@ -217,7 +217,7 @@ Partial Public Class BuiltinReports
         Dim objxrObj As Object
         Dim blnDomainctrlCanceled As Boolean
         Dim blnServerctrlCanceled As Boolean = False
-        Dim objConnectionStatus As ConMGRConnectionStatus
+        Dim objConnectionStatus As mVariables.ConMGRConnectionStatusEnum
 
         Dim colADsPath As New List(Of String)()
         Dim colAvailableCartBuffer As New List(Of String)()
@@ -265,7 +265,7 @@ Partial Public Class BuiltinReports
                     AssignedServerName = strServerName
                     strFolderPath = varShareFoldersList(intCount)
 
-                    LogEntry("", "", "Finding domain controller.Please wait", False, False)
+                    ShowDetailedProgressTrack("", "", "Finding domain controller.Please wait", False, False)
 
                     ' varShareDomainList is indexed in step with varShareFoldersList and must be
                     ' at least as long. A shorter list throws and ends the run.
@@ -302,7 +302,7 @@ Partial Public Class BuiltinReports
 
                     ' Reset for every folder so that a previous folder's connection result is not
                     ' reused.
-                    objConnectionStatus = ConMGRConnectionStatus.ConMGRConnectionStatusNotConnected
+                    objConnectionStatus = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected
                     blnServerctrlCanceled = True
                     If (IsInteractive = "Y") Then
                         If Not String.IsNullOrEmpty(AssignedDomainName) Then
@@ -316,19 +316,19 @@ Partial Public Class BuiltinReports
                             ConStatus2 = xObjConMGR.GetConnectionStatus(AssignedDomainName)
                             conObject = Nothing
                             If (xObjConMGR.GetConnectionObject(AssignedDomainName, conObject) = True) Then
-                                strPDCEMULUsername = conObject.GetInfo((ConMGRProperty.ConMGRPropertyUserName))
-                                strPDCEMULPassword = conObject.GetInfo(ConMGRProperty.ConMGRPropertyPassword)
+                                strPDCEMULUsername = conObject.GetInfo((mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName))
+                                strPDCEMULPassword = conObject.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                                 conObject = Nothing
 
                             End If
 
-                            If (Not (ConStatus2 = ConMGRProperty.ConMGRPropertyLoginCanceled)) Then
+                            If (Not (ConStatus2 = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled)) Then
                                 blnCanceled = ConnectToComputer(xObjConMGR, AssignedDomainName, AssignedDomainController, "root\cimv2", strPDCEMULUsername, strPDCEMULPassword, objConnection, blnServerctrlCanceled, MainWindowHandle, objConnectionStatus, blnDomainctrlCanceled, objConnectObject, blnlocaldomain)
                                 If (blnDomainctrlCanceled = True) Then
 
                                     If (xObjConMGR.GetConnectionObject(AssignedDomainName, objConnectAsInfo) = True) Then
-                                        strPDCEMULUsername = objConnectAsInfo.GetInfo((ConMGRProperty.ConMGRPropertyUserName))
-                                        strPDCEMULPassword = objConnectAsInfo.GetInfo(ConMGRProperty.ConMGRPropertyPassword)
+                                        strPDCEMULUsername = objConnectAsInfo.GetInfo((mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName))
+                                        strPDCEMULPassword = objConnectAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                                         objConnectAsInfo = Nothing
                                     End If
 
@@ -343,7 +343,7 @@ Partial Public Class BuiltinReports
                         blnLogonCanceled = HasRights("")
                     End If
 
-                    LogEntry("", "", "Currently processing: " & AssignedDomainName, False, False)
+                    ShowDetailedProgressTrack("", "", "Currently processing: " & AssignedDomainName, False, False)
                     ' Unlike GetDACpoliciesandRules, this creates a new BuildinReportsDAC per
                     ' folder and passes the folder path, not the controller, to the lookups.
                     ccCAPSRules = New NTFSAuditorDynamicAccesscontrol.BuildinReportsDAC

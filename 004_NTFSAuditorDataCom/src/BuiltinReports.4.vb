@@ -72,14 +72,14 @@ Partial Public Class BuiltinReports
         Dim lCtrlADConnectionManager As System.Object = Nothing
         Dim lCtrlConnectionManager As System.Object
         Dim lblnIsaccountserviceadded As Boolean = False
-        Dim lintConnectionStatus As ConnectionConstants.ConnectionStatus
+        Dim lintConnectionStatus As mVariables.ConMGRConnectionStatusEnum
         Dim lobjConnectionStatus As System.Object
         Dim lblnIsLocalBinding As Boolean
         Try
             ' Kept in a field so that status updates and the root-folder collection below use the
             ' same name.
             strListFolderPermissionparentfolder = strShareFolderName
-            UpdateFolderStatus(strListFolderPermissionparentfolder, strListFolderPermissionparentfolder, "Finding domain controller.Please wait", False, False)
+            ShowDetailedProgressTrack(strListFolderPermissionparentfolder, strListFolderPermissionparentfolder, "Finding domain controller.Please wait", False, False)
             If Not (String.IsNullOrEmpty(strDomainName)) Then
                 Dim lobjResourceComputerName As System.Object
                 ' Late-bound COM object created by ProgID. If it is not registered, CreateObject
@@ -113,7 +113,7 @@ Partial Public Class BuiltinReports
                 End If
             End If
 
-            lintConnectionStatus = ConnectionConstants.ConnectionStatus.ConMGRConnectionStatusNotConnected
+            lintConnectionStatus = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected
             lblnIsaccountserviceadded = True
             ' Only interactive runs resolve credentials. Non-interactive runs just record whether
             ' the current user has rights.
@@ -132,22 +132,22 @@ Partial Public Class BuiltinReports
                     lCtrlConnectionManager = Nothing
 
                     If xcmADConnectionmanager.GetConnectionObject(AssignedDomainName, lCtrlConnectionManager) = True Then
-                        strActiveDirUsername = lCtrlConnectionManager.GetInfo(ConnectionConstants.ConnectionProperty.ConMGRPropertyUserName)
-                        strActiveDirPassword = lCtrlConnectionManager.GetInfo(ConnectionConstants.ConnectionProperty.ConMGRPropertyPassword)
+                        strActiveDirUsername = lCtrlConnectionManager.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                        strActiveDirPassword = lCtrlConnectionManager.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                         lCtrlConnectionManager = Nothing
                     End If
 
                     ' Connecting is skipped only when the status equals the login-canceled value.
                     ' Every other status goes on to ConnectToComputer.
-                    If Not lobjConnectionStatus = ConnectionConstants.ConnectionProperty.ConMGRPropertyLoginCanceled Then
+                    If Not lobjConnectionStatus = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled Then
                         blnConnectionviaAD = ConnectToComputer(xcmADConnectionmanager, AssignedDomainName, _
                                AssignedDomainController, "root\cimv2", strActiveDirUsername, strActiveDirPassword, lobjManagmentScope, lblnIsaccountserviceadded, Me.MainWindowHandle, lintConnectionStatus, lblnIsConnected, lobjManagmentScopeforAuthentication, lblnIsLocalBinding)
                         ' Credentials are read again after a successful connect, so whatever the
                         ' connection ended up using is kept for the subfolder calls.
                         If lblnIsConnected = True Then
                             If xcmADConnectionmanager.GetConnectionObject(AssignedDomainName, lCtrlADConnectionManager) = True Then
-                                strActiveDirUsername = lCtrlADConnectionManager.GetInfo(ConnectionConstants.ConnectionProperty.ConMGRPropertyUserName)
-                                strActiveDirPassword = lCtrlADConnectionManager.GetInfo(ConnectionConstants.ConnectionProperty.ConMGRPropertyPassword)
+                                strActiveDirUsername = lCtrlADConnectionManager.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                                strActiveDirPassword = lCtrlADConnectionManager.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                                 lCtrlADConnectionManager = Nothing
                             End If
                         End If
@@ -160,22 +160,22 @@ Partial Public Class BuiltinReports
             Else
                 blnHasRights = HasRights("")
             End If
-            UpdateFolderStatus(strListFolderPermissionparentfolder, strListFolderPermissionparentfolder, "", False, False)
+            ShowDetailedProgressTrack(strListFolderPermissionparentfolder, strListFolderPermissionparentfolder, "", False, False)
             ' The share root is always collected first, whatever the level options are.
-            GetSubFolderPermissions(strServerName, strListFolderPermissionparentfolder, blnHideIdenticalPermissons, AssignedDomainName)
+            GetACLofDACFolder(strServerName, strListFolderPermissionparentfolder, blnHideIdenticalPermissons, AssignedDomainName)
             ' Level mode with level 0 walks the tree through ProcessDirectory. Any nonzero level
             ' uses the child list instead. With blnIsLevel False and level 0, only the root is
             ' collected.
             If blnIsLevel = True And lngSubfolderlevel = 0 Then
                 ProcessDirectory(blnIsLevel, strListFolderPermissionparentfolder, strServerName, blnHideIdenticalPermissons, strDomainName)
             ElseIf lngSubfolderlevel <> 0 Then
-                GetFolderschilds(strShareFolderName, lngSubfolderlevel, lstrSubDirectoryListArray)
+                TraverseSubFolders(strShareFolderName, lngSubfolderlevel, lstrSubDirectoryListArray)
                 For Each lstrDirectoryinfoLevel As String In lstrSubDirectoryListArray
-                    UpdateFolderStatus(strListFolderPermissionparentfolder, lstrDirectoryinfoLevel, "", False, False)
+                    ShowDetailedProgressTrack(strListFolderPermissionparentfolder, lstrDirectoryinfoLevel, "", False, False)
                     ' The root was already collected above, so it is skipped here to avoid a
                     ' duplicate entry.
                     If Not String.Equals(lstrDirectoryinfoLevel, strListFolderPermissionparentfolder) Then
-                        GetSubFolderPermissions(strServerName, lstrDirectoryinfoLevel, blnHideIdenticalPermissons, strDomainName)
+                        GetACLofDACFolder(strServerName, lstrDirectoryinfoLevel, blnHideIdenticalPermissons, strDomainName)
                     End If
                 Next
             End If
@@ -203,7 +203,7 @@ Partial Public Class BuiltinReports
         Dim lintLoopCounter As Integer
         Try
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Arrow
-            strBackUpTableNameReports = strtablename1
+            MainTable = strtablename1
             DatabaseName = "NTFSSABR.ark"
             ' The loop stops one short of the upper bound, so the final slot is never read. Every
             ' parallel list must hold at least as many entries as are processed.
@@ -248,8 +248,8 @@ Partial Public Class BuiltinReports
         Dim lintLoopCounter As Integer
         Try
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Arrow
-            strBackUpTableNameReports = strTableName1
-            strDomainListReports = strTableName2
+            MainTable = strTableName1
+            MtFKiZ = strTableName2
             DatabaseName = "NTFSSABR.ark"
 
             ' The loop stops one short of the upper bound, so the final slot is never read. Every
@@ -276,8 +276,8 @@ Partial Public Class BuiltinReports
                 AssignedServerName = strServerName
                 ' A fresh user/domain dictionary is created for each share so entries never carry
                 ' over from one share to the next.
-                _strUserDomainList = intializeHtable()
-                GetSubfolderDAC(strServerName, varShareFoldersList(lintLoopCounter), _strUserDomainList, varEnumShareFolderslevel(lintLoopCounter), varSubFolderlevelList(lintLoopCounter), blnHideIdenticalPermissons, varShareDomainList(lintLoopCounter))
+                _strUserDomainList = New Dictionary(Of String, List(Of String))
+                GetSubFolderDACPermission(strServerName, varShareFoldersList(lintLoopCounter), varEnumShareFolderslevel(lintLoopCounter), varSubFolderlevelList(lintLoopCounter), blnHideIdenticalPermissons, varShareDomainList(lintLoopCounter))
             Next
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetShareDACPermissions")
@@ -302,13 +302,13 @@ Partial Public Class BuiltinReports
         Dim lblnIslocalCredentials As Boolean = False
         Dim lCtrlADConnectionManager As System.Object = Nothing
         Dim lblnIsaccountserviceadded As Boolean = False
-        Dim lintConnectionStatus As ConnectionConstants.ConnectionStatus
+        Dim lintConnectionStatus As mVariables.ConMGRConnectionStatusEnum
         Dim lobjConnectionStatus As System.Object
         Dim lCtrlConnectionManager As System.Object
         Dim lblnIsLocalBinding As Boolean
         Try
             strListFolderPermissionparentfolder = strShareFolderName
-            UpdateFolderStatus("", "", "Finding domain controller.Please wait", False, False)
+            ShowDetailedProgressTrack("", "", "Finding domain controller.Please wait", False, False)
             If Not (String.IsNullOrEmpty(strDomainName)) Then
                 Dim ResourceComputerName As System.Object
                 ' Late-bound COM object created by ProgID. If it is not registered, CreateObject
@@ -337,7 +337,7 @@ Partial Public Class BuiltinReports
                 End If
             End If
 
-            lintConnectionStatus = ConnectionConstants.ConnectionStatus.ConMGRConnectionStatusNotConnected
+            lintConnectionStatus = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected
             lblnIsaccountserviceadded = True
             If IsInteractive = "Y" Then
                 If (String.IsNullOrEmpty(AssignedDomainName) = False) Then
@@ -351,21 +351,21 @@ Partial Public Class BuiltinReports
                     lCtrlConnectionManager = Nothing
 
                     If xcmADConnectionmanager.GetConnectionObject(AssignedDomainName, lCtrlConnectionManager) = True Then
-                        strActiveDirUsername = lCtrlConnectionManager.GetInfo(ConnectionConstants.ConnectionProperty.ConMGRPropertyUserName)
-                        strActiveDirPassword = lCtrlConnectionManager.GetInfo(ConnectionConstants.ConnectionProperty.ConMGRPropertyPassword)
+                        strActiveDirUsername = lCtrlConnectionManager.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                        strActiveDirPassword = lCtrlConnectionManager.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                         lCtrlConnectionManager = Nothing
                     End If
 
                     ' Connecting is skipped only when the status equals the login-canceled value.
-                    If Not lobjConnectionStatus = ConnectionConstants.ConnectionProperty.ConMGRPropertyLoginCanceled Then
+                    If Not lobjConnectionStatus = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled Then
                         blnConnectionviaAD = ConnectToComputer(xcmADConnectionmanager, AssignedDomainName, _
                                AssignedDomainController, "root\cimv2", strActiveDirUsername, strActiveDirPassword, lobjManagmentScope, lblnIsaccountserviceadded, Me.MainWindowHandle, lintConnectionStatus, lblnIsConnected, lobjManagmentScopeforAuthentication, lblnIsLocalBinding)
                         ' Credentials are re-read after connecting so later calls use the ones the
                         ' connection ended up with.
                         If lblnIsConnected = True Then
                             If xcmADConnectionmanager.GetConnectionObject(AssignedDomainName, lCtrlADConnectionManager) = True Then
-                                strActiveDirUsername = lCtrlADConnectionManager.GetInfo(ConnectionConstants.ConnectionProperty.ConMGRPropertyUserName)
-                                strActiveDirPassword = lCtrlADConnectionManager.GetInfo(ConnectionConstants.ConnectionProperty.ConMGRPropertyPassword)
+                                strActiveDirUsername = lCtrlADConnectionManager.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                                strActiveDirPassword = lCtrlADConnectionManager.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                                 lCtrlADConnectionManager = Nothing
                             End If
                         End If
@@ -376,9 +376,9 @@ Partial Public Class BuiltinReports
             Else
                 blnHasRights = HasRights("")
             End If
-            UpdateFolderStatus(strListFolderPermissionparentfolder, strListFolderPermissionparentfolder, "", False, False)
+            ShowDetailedProgressTrack(strListFolderPermissionparentfolder, strListFolderPermissionparentfolder, "", False, False)
             ' The share root is always collected before any depth option is applied.
-            GetSubFolderDACAffectedPermissions(strServerName, strListFolderPermissionparentfolder, blnHideIdenticalPermission, AssignedDomainName)
+            GetFolderAppliedDACPermissions(strServerName, strListFolderPermissionparentfolder, blnHideIdenticalPermission, AssignedDomainName)
             ' The leaf-only option overrides level mode at level 0. With leaf set, the branch
             ' below runs even when the level is 0.
             If blnIsLevel = True And lngSubfolderlevel = 0 And IncludeLeaf = False Then
@@ -387,35 +387,35 @@ Partial Public Class BuiltinReports
                 ' The options are tested in a fixed order: up-to, only-on, after, then leaf. If
                 ' several are set, only the first one that is True is applied.
                 If IncludeUpto = True Then
-                    GetFolderschilds(strShareFolderName, lngSubfolderlevel, lstrSubDirectoryListArray)
+                    TraverseSubFolders(strShareFolderName, lngSubfolderlevel, lstrSubDirectoryListArray)
                     For Each lstrDirectoryinfoIncludeupto In lstrSubDirectoryListArray
-                        UpdateFolderStatus(strListFolderPermissionparentfolder, lstrDirectoryinfoIncludeupto, "", False, False)
+                        ShowDetailedProgressTrack(strListFolderPermissionparentfolder, lstrDirectoryinfoIncludeupto, "", False, False)
                         If Not String.Equals(lstrDirectoryinfoIncludeupto, strListFolderPermissionparentfolder) Then
-                            GetSubFolderDACAffectedPermissions(strServerName, strListFolderPermissionparentfolder, blnHideIdenticalPermission, strDomainName)
+                            GetFolderAppliedDACPermissions(strServerName, strListFolderPermissionparentfolder, blnHideIdenticalPermission, strDomainName)
                         End If
                     Next
                 ElseIf IncludeOnlyon = True Then
-                    GetFolderschildsOnlyon(strShareFolderName, 0, lstrSubDirectoryListArray)
+                    TraverseSubFoldersOnlyOn(strShareFolderName, 0, lstrSubDirectoryListArray)
                     For Each lstrDirectoryinfoIncludeonly In lstrSubDirectoryListArray
-                        UpdateFolderStatus(strListFolderPermissionparentfolder, lstrDirectoryinfoIncludeonly, "", False, False)
+                        ShowDetailedProgressTrack(strListFolderPermissionparentfolder, lstrDirectoryinfoIncludeonly, "", False, False)
                         If Not String.Equals(lstrDirectoryinfoIncludeonly, strListFolderPermissionparentfolder) Then
-                            GetSubFolderDACAffectedPermissions(strServerName, strListFolderPermissionparentfolder, blnHideIdenticalPermission, strDomainName)
+                            GetFolderAppliedDACPermissions(strServerName, strListFolderPermissionparentfolder, blnHideIdenticalPermission, strDomainName)
                         End If
                     Next
                 ElseIf IncludeAfter = True Then
-                    GetFolderschildsAfter(strShareFolderName, 0, lstrSubDirectoryListArray)
+                    TraverseSubFoldersAfter(strShareFolderName, 0, lstrSubDirectoryListArray)
                     For Each lstrDirectoryinfoIncludeAfter In lstrSubDirectoryListArray
-                        UpdateFolderStatus(strListFolderPermissionparentfolder, lstrDirectoryinfoIncludeAfter, "", False, False)
+                        ShowDetailedProgressTrack(strListFolderPermissionparentfolder, lstrDirectoryinfoIncludeAfter, "", False, False)
                         If Not String.Equals(lstrDirectoryinfoIncludeAfter, strListFolderPermissionparentfolder) Then
-                            GetSubFolderDACAffectedPermissions(strServerName, strListFolderPermissionparentfolder, blnHideIdenticalPermission, strDomainName)
+                            GetFolderAppliedDACPermissions(strServerName, strListFolderPermissionparentfolder, blnHideIdenticalPermission, strDomainName)
                         End If
                     Next
                 ElseIf IncludeLeaf = True Then
-                    GetFolderschildsLeaf(strShareFolderName, lstrSubDirectoryListArray)
+                    TraverseSubFoldersOnLeaf(strShareFolderName, lstrSubDirectoryListArray)
                     For Each lstrDirectoryinfoIncludeLeaf In lstrSubDirectoryListArray
-                        UpdateFolderStatus(strListFolderPermissionparentfolder, lstrDirectoryinfoIncludeLeaf, "", False, False)
+                        ShowDetailedProgressTrack(strListFolderPermissionparentfolder, lstrDirectoryinfoIncludeLeaf, "", False, False)
                         If Not String.Equals(lstrDirectoryinfoIncludeLeaf, strListFolderPermissionparentfolder) Then
-                            GetSubFolderDACAffectedPermissions(strServerName, strListFolderPermissionparentfolder, blnHideIdenticalPermission, strDomainName)
+                            GetFolderAppliedDACPermissions(strServerName, strListFolderPermissionparentfolder, blnHideIdenticalPermission, strDomainName)
                         End If
                     Next
                 End If

@@ -93,7 +93,7 @@ Partial Public Class BuiltinReports
                     ' The connection attempt is skipped when the connection manager reports the
                     ' login as cancelled.
                     If Not (connectionStatus = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled) Then
-                        m_bStatus = ConnectionSupport.ConnectionFunctions.ConnectToComputer(m_ConnectionManager, AssignedDomainName, AssignedDomainController, "root\cimv2", m_LoggedinUserName, m_LoggedinPassword, ConnectAsLoggedIn, accCreated, MainWindowHandle, connectStatus, ReturnStatus, accountObject, bIsLocalBinding)
+                        m_bStatus = HfayH.HYMIw.ConnectToComputer(m_ConnectionManager, AssignedDomainName, AssignedDomainController, "root\cimv2", m_LoggedinUserName, m_LoggedinPassword, ConnectAsLoggedIn, accCreated, MainWindowHandle, connectStatus, ReturnStatus, accountObject, bIsLocalBinding)
 
                         ' After a successful connect, credentials are re-read from the connection
                         ' object so later account status queries use the ones actually accepted.
@@ -119,7 +119,7 @@ Partial Public Class BuiltinReports
 
             ' The root folder is stored first, before any subfolder, whatever selection mode is
             ' used.
-            StorePermissions(m_FolderName, m_FolderName, "", False, False)
+            ShowDetailedProgressTrack(m_FolderName, m_FolderName, "", False, False)
             StoreEffectiveDACPermissionForFolder(strShareName, m_FolderName, is_subfolder_level_specified, AssignedDomainName)
             ' The whole tree is walked only when no level and no rights filter is set. Otherwise
             ' the Upto, Onlyon, After and Leaf modes are tried in that order and only the first
@@ -128,9 +128,9 @@ Partial Public Class BuiltinReports
                 ProcessDirectory(is_include_subfolders, m_FolderName, strShareName, is_subfolder_level_specified, domainName)
             ElseIf lnSubLevel <> 0 Or IncludeLeaf Then
                 If IncludeUpto Then
-                    GetFolderstoBeSelected(folderName, lnSubLevel, itemsTest)
+                    TraverseSubFolders(folderName, lnSubLevel, itemsTest)
                     For Each testName In itemsTest
-                        StorePermissions(m_FolderName, testName, "", False, False)
+                        ShowDetailedProgressTrack(m_FolderName, testName, "", False, False)
                         ' String.Equals here is ordinal and case-sensitive. The root was already
                         ' stored at the top, so it is skipped, but a copy of the root path
                         ' differing only in case would be stored twice.
@@ -140,20 +140,20 @@ Partial Public Class BuiltinReports
 
                     Next
                 ElseIf IncludeOnlyon Then
-                    GetFoldersatSpecificLevel(folderName, 0, itemsTest)
+                    TraverseSubFoldersOnlyOn(folderName, 0, itemsTest)
 
                     For Each testNameIncludeOnylon In itemsTest
-                        StorePermissions(m_FolderName, testNameIncludeOnylon, "", False, False)
+                        ShowDetailedProgressTrack(m_FolderName, testNameIncludeOnylon, "", False, False)
                         If Not String.Equals(testNameIncludeOnylon, m_FolderName) Then
                             StoreEffectiveDACPermissionForFolder(strShareName, testNameIncludeOnylon, is_subfolder_level_specified, domainName)
                         End If
 
                     Next
                 ElseIf IncludeAfter Then
-                    GetFoldersAfterLevel(folderName, 0, itemsTest)
+                    TraverseSubFoldersAfter(folderName, 0, itemsTest)
 
                     For Each testNameIncludeafter In itemsTest
-                        StorePermissions(m_FolderName, testNameIncludeafter, "", False, False)
+                        ShowDetailedProgressTrack(m_FolderName, testNameIncludeafter, "", False, False)
                         If Not String.Equals(testNameIncludeafter, m_FolderName) Then
                             StoreEffectiveDACPermissionForFolder(strShareName, testNameIncludeafter, is_subfolder_level_specified, domainName)
                         End If
@@ -163,10 +163,10 @@ Partial Public Class BuiltinReports
                 ElseIf IncludeLeaf Then
                     ' Rights-based selection reports every account found in each folder's rules,
                     ' rather than only the accounts in m_AccountList.
-                    GetFoldersAsPerTheRights(folderName, itemsTest)
+                    TraverseSubFoldersOnLeaf(folderName, itemsTest)
 
                     For Each testNameIncludeLeaf In itemsTest
-                        StorePermissions(m_FolderName, testNameIncludeLeaf, "", False, False)
+                        ShowDetailedProgressTrack(m_FolderName, testNameIncludeLeaf, "", False, False)
                         If Not String.Equals(testNameIncludeLeaf, m_FolderName) Then
                             GetFolderObjectEffectiveDACPermissionsforfolder(strShareName, testNameIncludeLeaf, is_subfolder_level_specified, domainName)
                         End If
@@ -211,12 +211,12 @@ Partial Public Class BuiltinReports
         Dim objbuiltinreportsDAC As NTFSAuditorDynamicAccesscontrol.BuildinReportsDAC
 
         Try
-            shareFolder = GetShareFolderNameFromUNCPath(txtPath)
+            shareFolder = GetShareFolderNameFromUNCPath(strShareUNCPath)
             ' Path.GetFileName keeps the last segment, so a path ending in "...\Finance\Q1" gives
             ' "Q1".
             shareFolder = System.IO.Path.GetFileName(shareFolder)
-            If String.Equals(txtPath, folderName) Then
-                shareNameUNCPath = txtPath
+            If String.Equals(strShareUNCPath, folderName) Then
+                shareNameUNCPath = strShareUNCPath
                 displayFolderName = GetShareFolderNameFromUNCPath(folderName)
                 displayFolderName = System.IO.Path.GetFileName(displayFolderName)
             Else
@@ -264,10 +264,10 @@ Partial Public Class BuiltinReports
             Dim listEffectiveDACPermission As List(Of String) = New List(Of String)
             Dim objEffectivePermission As NTFSAuditorDynamicAccesscontrol.BuildinReportsDAC
         Try
-            shareFolder = GetShareFolderNameFromUNCPath(txtPath)
+            shareFolder = GetShareFolderNameFromUNCPath(strShareUNCPath)
             shareFolder = System.IO.Path.GetFileName(shareFolder)
-            If String.Equals(txtPath, folderName) Then
-                shareNameUNCPath = txtPath
+            If String.Equals(strShareUNCPath, folderName) Then
+                shareNameUNCPath = strShareUNCPath
                 displayFolderName = GetShareFolderNameFromUNCPath(folderName)
                 displayFolderName = System.IO.Path.GetFileName(displayFolderName)
             Else
@@ -326,10 +326,10 @@ Partial Public Class BuiltinReports
             Dim testName As String = ""
             Dim itemsToAdd As String()
             Try
-                shareFolder = GetShareFolderNameFromUNCPath(txtPath)
+                shareFolder = GetShareFolderNameFromUNCPath(strShareUNCPath)
                 shareFolder = System.IO.Path.GetFileName(shareFolder)
-                If String.Equals(txtPath, folderName) Then
-                    shareNameUNCPath = txtPath
+                If String.Equals(strShareUNCPath, folderName) Then
+                    shareNameUNCPath = strShareUNCPath
                     displayFolderName = GetShareFolderNameFromUNCPath(folderName)
                     displayFolderName = System.IO.Path.GetFileName(displayFolderName)
                 Else
@@ -428,7 +428,7 @@ Partial Public Class BuiltinReports
             Dim strSIduser1 As New SecurityIdentifier(strAccountName)
             Dim strSamAccName1 As String = String.Empty
             Dim strAccType1 As String = String.Empty
-            GetAccountSamName(strSIduser1, AssignedServerName, strSamAccName1, strAccType1, "")
+            TranslateAccountSid(strSIduser1, AssignedServerName, strSamAccName1, strAccType1, "")
             ' Only user accounts get the connection setup and status lookup. For other types
             ' connectAs stays empty unless the account is unknown.
             If strAccType1 = "User" Then
@@ -447,7 +447,7 @@ Partial Public Class BuiltinReports
                             connectAsObj = Nothing
                         End If
                         If Not (connectionStatus = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled) Then
-                            m_bStatus = ConnectionSupport.ConnectionFunctions.ConnectToComputer(m_ConnectionManager, AssignedDomainName, AssignedDomainController, "root\cimv2", m_LoggedinUserName, m_LoggedinPassword, ConnectAsLoggedIn, accCreated, MainWindowHandle, connectStatus, ReturnStatus, accountObject, bIsLocalBinding)
+                            m_bStatus = HfayH.HYMIw.ConnectToComputer(m_ConnectionManager, AssignedDomainName, AssignedDomainController, "root\cimv2", m_LoggedinUserName, m_LoggedinPassword, ConnectAsLoggedIn, accCreated, MainWindowHandle, connectStatus, ReturnStatus, accountObject, bIsLocalBinding)
 
                             If ReturnStatus Then
                                 If m_ConnectionManager.GetConnectionObject(AssignedDomainName, connectedObj) Then
@@ -465,7 +465,7 @@ Partial Public Class BuiltinReports
                 End If
                 ' The status lookup needs a domain controller. Without one, connectAs stays empty.
                 If Not String.IsNullOrEmpty(AssignedDomainController) Then
-                    GetSidFromString(strSamAccName1, strSIdUser)
+                    strSIdUser = GetAccountSid(strSamAccName1, AssignedDomainController)
                     If Not String.IsNullOrEmpty(strSIdUser) Then
                         ' When the logon has rights the status query runs with empty credentials,
                         ' meaning the current logon. Otherwise it uses the stored credentials.
@@ -501,7 +501,7 @@ Partial Public Class BuiltinReports
                         ' with itemsToAdd(intI), so the field must hold at least as many entries
                         ' as the list, or the index throws and the rest of this account's rows are
                         ' lost.
-                        Write2TableEffectiveDACPermission(m_ErrorLogFileName, AssignedServerName, shareFolder, displayFolderName, folderName, strFolderOwner, strSamAccName1, itemsToAdd(intI).ToString, _DACPermissions, False, connectAs)
+                        Write2TableEffectiveDACPermission(MtFKiZ, AssignedServerName, shareFolder, displayFolderName, folderName, strFolderOwner, strSamAccName1, itemsToAdd(intI).ToString, _DACPermissions, False, connectAs)
                         intI = intI + 1
                     Else
                         ' Empty entries write no row but still advance intI, so later entries stay

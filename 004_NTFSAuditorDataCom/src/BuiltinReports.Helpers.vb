@@ -1371,8 +1371,11 @@ Partial Public Class BuiltinReports
                         End Sub)
     End Function
 
-    ''' <summary>The audit search over the shares' files (ProcessDirectoryWithFile as a search report).</summary>
-    Public Function SearchShareFileAuditPermissions(ByVal varShareFoldersList As Object(), ByVal varEnumShareFolderslevel As Object(), ByVal varSubFolderlevelList As Object(), ByVal strTableName1 As String, ByVal strTableName2 As String, ByVal blnHideIdenticalPermissons As Boolean, ByVal varShareDomainList As Object()) As Task
+    ''' <summary>
+    ''' The permission or audit search over the shares' files (ProcessDirectoryWithFile as a search
+    ''' report); the level lists are taken as GetSharePermisisonsForFiles takes them.
+    ''' </summary>
+    Public Function SearchShareFileAuditPermissions(ByVal varShareFoldersList As Object(), ByVal varEnumShareFolderslevel As Object(), ByVal varSubFolderlevelList As Object(), ByVal strTableName1 As String, ByVal strTableName2 As String, ByVal blnHideIdenticalPermissons As Boolean, ByVal varShareDomainList As Object(), Optional ByVal varEnumIncludeUptoList As Object() = Nothing, Optional ByVal varEnumIncludeOnlyonList As Object() = Nothing, Optional ByVal varEnumIncludeAfterList As Object() = Nothing, Optional ByVal varEnumIncludeLeafList As Object() = Nothing) As Task
         Return Task.Run(Sub()
                             IsSearchReport = True
                             ForEachReportShare(varShareFoldersList, varEnumShareFolderslevel, varSubFolderlevelList, strTableName1, strTableName2, varShareDomainList, Sub(strShare, strServer, blnSub, strDomain) ProcessDirectoryWithFile(strShare, strServer, blnHideIdenticalPermissons, blnSub, strDomain))
@@ -1639,4 +1642,63 @@ Partial Public Class BuiltinReports
         Return False
     End Function
 
+
+    ''' <summary>
+    ''' One row of a DAC report table: the values go, as parameters, into the named columns of the
+    ''' Access table (in the report's database) or of the SQL Server table (in the SQL database).
+    ''' </summary>
+    Private Function InsertDACRow(ByVal strTableName As String, ByVal strColumns As String, ByVal ParamArray strValues() As String) As Boolean
+        Dim strQuery As String = String.Join(",", Enumerable.Repeat("?", strValues.Length))
+        Try
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                Dim Conn As OleDbConnection = Nothing
+                If Not HfayH.HYMIw.OpenOLEDBConnection(Conn, CurrentPath(DatabaseName)) Then Return False
+                Using MDBcmd As New OleDbCommand("INSERT INTO " & strTableName & " (" & strColumns & ") VALUES (" & strQuery & ")", Conn)
+                    AddTextParameters(MDBcmd, strValues)
+                    MDBcmd.ExecuteNonQuery()
+                End Using
+                HfayH.HYMIw.CloseOLEDBConnection(Conn)
+            Else
+                Dim sqlConn As New SqlClient.SqlConnection()
+                If Not HfayH.HYMIw.OpenSQLConnection(sqlConn, "Master") Then Return False
+                strQuery = String.Join(",", Enumerable.Range(0, strValues.Length).Select(Function(i) "@p" & i))
+                Using sqlCmd As New SqlClient.SqlCommand("INSERT INTO [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & " (" & strColumns & ") VALUES (" & strQuery & ")", sqlConn)
+                    AddTextParameters(sqlCmd, strValues)
+                    sqlCmd.ExecuteNonQuery()
+                End Using
+                HfayH.HYMIw.CloseSQLConnection(sqlConn, True)
+            End If
+            Return True
+        Catch ex As Exception
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "InsertDACRow")
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>A central access policy row (domain, policy, its rules) of the CAP table; the flag the callers pass selects nothing here.</summary>
+    Private Sub SampleMethodForAll(ByVal strTableName As String, ByVal strPolicyName As String, ByVal strRuleValue As String, ByVal strDomainName As String, ByVal blnPolicy As Boolean)
+        InsertDACRow(strTableName, "[Domain Name],[Policy Name],[Rule Value]", strDomainName, strPolicyName, strRuleValue)
+    End Sub
+
+    ''' <summary>A central access rule's permission entry (rule, its resource condition, trustee, allow/deny, rights) of the CAR table.</summary>
+    Private Sub PermMethodForAll(ByVal strTableName As String, ByVal strResourceCondition As String, ByVal strRuleName As String, ByVal strTrustee As String, ByVal strAccessType As String, ByVal strPermissions As String)
+        InsertDACRow(strTableName, "[Rule Name],[Rule Condition],[User Name],[Access Type],[Security]", strRuleName, strResourceCondition, strTrustee, strAccessType, strPermissions)
+    End Sub
+
+    ''' <summary>The applied-policy report row of a folder: host, share, folder name and path, applied central access policy, owner.</summary>
+    Private Sub Write2StatisticsTableDAC(ByVal strTableName As String, ByVal strHostName As String, ByVal strShareName As String, ByVal strFolderName As String, ByVal strFolderPath As String, ByVal strAppliedPolicy As String, ByVal strOwner As String, ByVal blnTrimPath As Boolean, ByVal strExtraInfo As String)
+        Dim strStoredPath As String = String.Empty
+        GetLocationPath(strFolderPath, strStoredPath, blnTrimPath)
+        InsertDACRow(strTableName, "[Host Name],[ShareName],[Sub-Folders],[Folder Path],[Applied Policy],[Owner]", strHostName, strShareName, strFolderName, strStoredPath, strAppliedPolicy, strOwner)
+    End Sub
+
+    ''' <summary>
+    ''' An account's DAC permission row on a folder: host, share, folder name and path, applied
+    ''' policy, account, rights, what limits the access and the account type (with its status).
+    ''' </summary>
+    Private Sub Write2TableEffectiveDACPermission(ByVal strTableName As String, ByVal strHostName As String, ByVal strShareName As String, ByVal strFolderName As String, ByVal strFolderPath As String, ByVal strAppliedPolicy As String, ByVal strUserName As String, ByVal strLimitedBy As String, ByVal strSecurity As String, ByVal blnTrimPath As Boolean, ByVal strAccountType As String)
+        Dim strStoredPath As String = String.Empty
+        GetLocationPath(strFolderPath, strStoredPath, blnTrimPath)
+        InsertDACRow(strTableName, "[Host Name],[SecShareName],[SecFolderName],[SecFolderPath],[Applied Policy],[User Name],[Security],[Access Limited by],[Account Type]", strHostName, strShareName, strFolderName, strStoredPath, strAppliedPolicy, strUserName, strSecurity, strLimitedBy, strAccountType)
+    End Sub
 End Class
