@@ -813,7 +813,7 @@ Partial Public Class Reports
                             If IncludeFiles = False Then
                                 Await objBuiltinReports.SearchSharedFolderPermissions(ReportDetails, GArr_ControlFlag, AclId, GArr_Tables(0), GArr_Tables(1), GBln_IncludeShares, GArr_DomainName, GArr_UserNameFilter, GArr_SharePermission, GArr_Exclude_Inherited_Aces, GArr_Exclude_Administrative_Aces)
                             Else
-                                Await objBuiltinReports.SearchShareFilePermissions(ReportDetails, GArr_ControlFlag, AclId, GArr_Tables(0), GArr_Tables(1), GBln_IncludeShares, GArr_DomainName, GArr_UserNameFilter, GArr_SharePermission, GArr_Exclude_Inherited_Aces, GArr_Exclude_Administrative_Aces)
+                                Await objBuiltinReports.SearchShareFileAuditPermissions(ReportDetails, GArr_ControlFlag, AclId, GArr_Tables(0), GArr_Tables(1), GBln_IncludeShares, GArr_DomainName, GArr_UserNameFilter, GArr_SharePermission, GArr_Exclude_Inherited_Aces, GArr_Exclude_Administrative_Aces)
                             End If
                         ElseIf IsSearchReport And IsAuditReport Then
 
@@ -834,7 +834,7 @@ Partial Public Class Reports
                             If IncludeFiles = False Then
                                 Await objBuiltinReports.SearchSharedFolderPermissions(ReportDetails, GArr_ControlFlag, AclId, GArr_Tables(0), GArr_Tables(1), GBln_IncludeShares, GArr_DomainName, Nothing, Nothing, Nothing, Nothing)
                             Else
-                                Await objBuiltinReports.SearchShareFilePermissions(ReportDetails, GArr_ControlFlag, AclId, GArr_Tables(0), GArr_Tables(1), GBln_IncludeShares, GArr_DomainName, Nothing, Nothing, Nothing, Nothing)
+                                Await objBuiltinReports.SearchShareFileAuditPermissions(ReportDetails, GArr_ControlFlag, AclId, GArr_Tables(0), GArr_Tables(1), GBln_IncludeShares, GArr_DomainName, Nothing, Nothing, Nothing, Nothing)
                             End If
                         End If
 

@@ -290,6 +290,36 @@ Partial Public Class Reports
             CloseOptionsRow(objConnection)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' The grid header with a column for each of the report's criteria chosen in tblReportConfig
+    ''' (Report1/2: the names of GetCriteria1, Report5/6: the details of GetCriteria2), each led by
+    ''' a tab; strCaptions, when given, holds the caption shown for each criterion in the same order.
+    ''' </summary>
+    Private Function ApplyTranslationByChecking(ByVal strHeader As String, Optional ByVal strCaptions() As String = Nothing) As String
+        Dim strText As String = strHeader
+        Dim strCriteria() As String = Nothing
+        Dim strColumnName As String = String.Empty
+        Select Case Replace(objDataHandler.GStr_Tab, "Reports-", "")
+            Case "Report1", "Report2"
+                strCriteria = GetCriteria1
+                strColumnName = "Name"
+            Case "Report5", "Report6"
+                strCriteria = GetCriteria2
+                strColumnName = "Detail"
+        End Select
+        If strCriteria Is Nothing Then Return strText
+        For intIndex As Integer = 0 To UBound(strCriteria)
+            If mGlob.HasData("Select " & strColumnName & " from tblReportConfig where " & strColumnName & " = " & mGlob.Quotes(strCriteria(intIndex)), objDataHandler.DbName(".")) Then
+                If strCaptions Is Nothing Then
+                    strText = strText & vbTab & strCriteria(intIndex)
+                Else
+                    strText = strText & vbTab & strCaptions(intIndex)
+                End If
+            End If
+        Next
+        Return strText
+    End Function
 End Class
 
 ''' <summary>

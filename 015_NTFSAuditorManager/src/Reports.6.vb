@@ -240,7 +240,7 @@ Partial Public Class Reports
             ' the day.
             strNowString = Support.Format(Today, " dd mmm yyyy") & " " & TimeOfDay()
             mGlob.LockWindowUpdate(0)
-            ReportShareSecurity(strReportID, WndHandle, strNowString, varDomains, varServers, varDomainsUserName, VarDomainPassword, varServerUserName, VarServerPassword)
+            CollectShares(strReportID, WndHandle, strNowString, varDomains, varServers, varDomainsUserName, VarDomainPassword, varServerUserName, VarServerPassword)
             Exit Sub
         ElseIf strReportID = "Report217" Then
             bClassObj = New BuiltinReports
