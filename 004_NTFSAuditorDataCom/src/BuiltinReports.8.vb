@@ -86,21 +86,21 @@ Partial Public Class BuiltinReports
         strfilename = String.Empty
 
         Try
-            GetObjectTypeofFileSystemObject(UNCFilePath, strType)
+            GetInitialPath(UNCFilePath, strType)
 
-            ' The share name comes from TargetDirectoryPath, not from UNCFilePath, so every row of
+            ' The share name comes from strShareUNCPath, not from UNCFilePath, so every row of
             ' one scan carries the share name of the scan root.
-            ShareFolderName = GetShareFolderNameFromUNCPath(TargetDirectoryPath)
+            ShareFolderName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             ShareFolderName = Path.GetFileName(ShareFolderName)
 
             If strType = TYPE_FILE Then
                 GetShareFolderNameFromUNCPathForFile(UNCFilePath, strLONGPATH)
                 strfilename = Path.GetFileName(strLONGPATH)
             ElseIf strType = TYPE_FOLDER Then
-                ' Only the scan root itself keeps TargetDirectoryPath as its long path. Any other
+                ' Only the scan root itself keeps strShareUNCPath as its long path. Any other
                 ' folder gets its parent directory as the long path, with "\\" put in front.
-                If String.Equals(TargetDirectoryPath, UNCFilePath) Then
-                    strLONGPATH = TargetDirectoryPath
+                If String.Equals(strShareUNCPath, UNCFilePath) Then
+                    strLONGPATH = strShareUNCPath
                     strfilename = GetShareFolderNameFromUNCPath(UNCFilePath)
                     strfilename = Path.GetFileName(strfilename)
                 Else
@@ -114,7 +114,7 @@ Partial Public Class BuiltinReports
 
             afilesecurity = File.GetAccessControl(UNCFilePath)
 
-            GetOwnerNameOfFileorDirectory(afilesecurity, ServerName, ownerName)
+            GetFolderOwner(afilesecurity, ServerName, ownerName)
 
             ' In non-interactive mode the path is written to the stream and the status file before
             ' the inheritance check, so paths that are later skipped are still recorded.
@@ -127,12 +127,12 @@ Partial Public Class BuiltinReports
 
             ' The full ACL breakdown runs only for objects whose permissions differ from their
             ' parent's, and only if the object row was inserted (the call returns True).
-            If Not IsPermissionSameAsParent(UNCFilePath) Then
+            If Not AllowOnlyNonsecurityAudit(UNCFilePath) Then
                 If StoreFileProperties(MainTable, ServerName, ShareFolderName, strfilename, strType, UNCFilePath, ownerName, False) Then
                     If strType = TYPE_FILE Then
                         SeperateUserAndGroupsFromAceListUsingDictionaryFile(ShareFolderName, strfilename, UNCFilePath, ServerName, StrDomainName)
                     Else
-                        SeperateUserAndGroupsFromAceListUsingDictionaryFolder(ShareFolderName, strfilename, UNCFilePath, ServerName, StrDomainName)
+                        SeperateUserAndGroupsFromAceList_UsingDictionary_FolderFile(ShareFolderName, strfilename, UNCFilePath, ServerName, StrDomainName)
                     End If
                 End If
             ElseIf Not lbhidesamperm Then
@@ -149,7 +149,7 @@ Partial Public Class BuiltinReports
                             StoreFileProperties(MainTable, ServerName, ShareFolderName, strfilename, strType, UNCFilePath, ownerName, False)
                             StoreFolderSecurity(MtFKiZ, ServerName, ShareFolderName, strfilename, UNCFilePath, inheritance, accessRules, inheritedFlag, sids, "", "", "", "", False, "")
                         Else
-                            GetSelectedAccountsFromDB(ReportId, TargetDirectoryPath, MainTable, MtFKiZ)
+                            GetSelectedAccountsFromDB(ReportId, strShareUNCPath, MainTable, MtFKiZ)
                             If iMWy Then
                                 StoreFileProperties(MainTable, ServerName, ShareFolderName, strfilename, strType, UNCFilePath, ownerName, False)
                                 StoreFolderSecurity(MtFKiZ, ServerName, ShareFolderName, strfilename, UNCFilePath, inheritance, accessRules, inheritedFlag, sids, "", "", "", "", False, "")
@@ -248,7 +248,7 @@ Partial Public Class BuiltinReports
 
             ' The owner is resolved against the server taken from the file's own path, not against
             ' the ServerName argument.
-            GetOwnerNameOfFileorDirectory(File_secuinstance, strAuditUNCShareFolderPath, ownerName)
+            GetFolderOwner(File_secuinstance, strAuditUNCShareFolderPath, ownerName)
 
             Dim UserInheritedGroup As String = String.Empty
             Dim AccountName As String = String.Empty
@@ -260,8 +260,8 @@ Partial Public Class BuiltinReports
                 ' AccountName and UserInheritedGroup are reused from one rule to the next. If a
                 ' rule's type is none of "Alias", "Group", "User" or "Well Known Sid", the If
                 ' chain below has no Else, so that rule is dropped.
-                IdentityReferenceTranslation(rule.IdentityReference, strAuditUNCShareFolderPath, AccountName, UserInheritedGroup, "")
-                WellKnownInheritedPermission = GetEffectiveRights(rule.FileSystemRights)
+                TranslateAccountSid(rule.IdentityReference, strAuditUNCShareFolderPath, AccountName, UserInheritedGroup, "")
+                WellKnownInheritedPermission = GetAceRights(rule.FileSystemRights)
                 WellKnownDirectPermission = WellKnownInheritedPermission
 
                 If rule.AccessControlType = AccessControlType.Allow Then
@@ -482,7 +482,7 @@ Partial Public Class BuiltinReports
             ' Any report other than Report225 writes the rules found in the ACL. Report225 first
             ' adds the chosen accounts from fb and then writes through SeperateInvlidAccountlist.
             If ReportId <> "Report225" Then
-                SeperateUserAndGroups(ServerName, ListOfPermission, ListOfInheritedPermissionNotInherited, ListOfGroup, ListOfPermissionNotInheritedGroup, ListOfWellKnownGroup, ListOfInheritedPermissionNotInheritedGroupNotInherited, ShareFolderName, FileName, UNCFilePath, StrDomainName, ownerName)
+                GetUsersEffectivePermissionFromDictionary_FileFolder(ServerName, ListOfPermission, ListOfInheritedPermissionNotInherited, ListOfGroup, ListOfPermissionNotInheritedGroup, ListOfWellKnownGroup, ListOfInheritedPermissionNotInheritedGroupNotInherited, ShareFolderName, FileName, UNCFilePath, StrDomainName, ownerName)
             Else
 
                 ' Each key of fb is an account alias. The first item of its list, if not empty,
@@ -527,7 +527,7 @@ Partial Public Class BuiltinReports
                         ' outer Catch then ends the whole method, so no rows are written for this
                         ' file and the remaining aliases are not processed.
                         oSid = New SecurityIdentifier(ca_Sid)
-                        IdentityReferenceTranslation(oSid, ServerName, ca_accountName, ca_accountType, "")
+                        TranslateAccountSid(oSid, ServerName, ca_accountName, ca_accountType, "")
                         ' The account is logged as untranslatable, but processing goes on. Whether
                         ' it is added depends on the name check below.
                         If String.Equals(ca_accountName, UNKNOWN_ACCOUNT, StringComparison.InvariantCultureIgnoreCase) Then
@@ -593,7 +593,7 @@ Partial Public Class BuiltinReports
                     End If
                 Next
 
-                SeperateInvlidAccountlist(ListOfPermission, ListOfInheritedPermissionNotInherited, ListOfGroup, ListOfPermissionNotInheritedGroup, ListOfWellKnownGroup, ListOfInheritedPermissionNotInheritedGroupNotInherited, ShareFolderName, FileName, UNCFilePath, StrDomainName, ListOfinvalidAccount, ownerName, ServerName)
+                GetEffectivePermissionSingleReportType225(ListOfPermission, ListOfInheritedPermissionNotInherited, ListOfGroup, ListOfPermissionNotInheritedGroup, ListOfWellKnownGroup, ListOfInheritedPermissionNotInheritedGroupNotInherited, ShareFolderName, FileName, UNCFilePath, StrDomainName, ListOfinvalidAccount, ownerName, ServerName)
 
             End If
 
@@ -608,5 +608,5 @@ Partial Public Class BuiltinReports
 #End Region
 
     Dim eq As String
-    Dim fb As Dictionary(Of String, List(Of String))
+    Dim fb As New Dictionary(Of String, List(Of String))
 End Class

@@ -1312,13 +1312,6 @@ Partial Public Class BuiltinReports
     End Class
 
     ''' <summary>
-    ''' The current folder (progress text) and the trustees a search looks for. BuiltinReports.8.vb
-    ''' declares both as well; it is not in the build yet, and when it comes in these two go.
-    ''' </summary>
-    Private eq As String
-    Private fb As New Dictionary(Of String, List(Of String))
-
-    ''' <summary>
     ''' The disabled-account vulnerability rows of one folder: each access rule whose account is
     ''' a disabled (or expired) directory user.
     ''' </summary>
@@ -1701,4 +1694,76 @@ Partial Public Class BuiltinReports
         GetLocationPath(strFolderPath, strStoredPath, blnTrimPath)
         InsertDACRow(strTableName, "[Host Name],[SecShareName],[SecFolderName],[SecFolderPath],[Applied Policy],[User Name],[Security],[Access Limited by],[Account Type]", strHostName, strShareName, strFolderName, strStoredPath, strAppliedPolicy, strUserName, strSecurity, strLimitedBy, strAccountType)
     End Sub
+
+    ''' <summary>
+    ''' The effective-permission rows of each folder in lstFolders and of the files in it
+    ''' (GetFileObjectEffectivePermissionAsync per item); a folder that can't be listed keeps its
+    ''' own row only.
+    ''' </summary>
+    Private Sub ProcessEffectiveFileFolders(ByVal lstFolders As List(Of String), ByVal strServerName As String, ByVal blnHideSamePermissions As Boolean, ByVal strDomainName As String)
+        For Each strFolder As String In lstFolders
+            If blnStopExecution Then Exit For
+            GetFileObjectEffectivePermissionAsync(strServerName, strFolder, blnHideSamePermissions, strDomainName)
+            Try
+                For Each strFile As String In System.IO.Directory.GetFiles(strFolder)
+                    GetFileObjectEffectivePermissionAsync(strServerName, strFile, blnHideSamePermissions, strDomainName)
+                Next
+            Catch ex As Exception
+                WriteToLog(Err.Number, ex.Message, "Built-in Reports", "ProcessEffectiveFileFolders")
+            End Try
+        Next
+    End Sub
+
+    ''' <summary>The folder and, with blnEnumSubFolders, every folder under it.</summary>
+    Private Function ProcessDirectoryForEffectiveFileAsync(ByVal strTargetDirectory As String, ByVal strServerName As String, ByVal blnHideSamePermissions As Boolean, ByVal blnEnumSubFolders As Boolean, ByVal strDomainName As String) As Task
+        Return Task.Run(Sub()
+                            Dim lstFolders As New List(Of String) From {strTargetDirectory}
+                            If blnEnumSubFolders Then
+                                Try
+                                    lstFolders.AddRange(System.IO.Directory.GetDirectories(strTargetDirectory, "*", System.IO.SearchOption.AllDirectories))
+                                Catch ex As Exception
+                                    WriteToLog(Err.Number, ex.Message, "Built-in Reports", "ProcessDirectoryForEffectiveFileAsync")
+                                End Try
+                            End If
+                            ProcessEffectiveFileFolders(lstFolders, strServerName, blnHideSamePermissions, strDomainName)
+                        End Sub)
+    End Function
+
+    ''' <summary>The folder and its sub-folders down to lngSubFolderLevel levels below lngLevel.</summary>
+    Private Function ProcessDirectoryForEffectiveFileAsyncUpto(ByVal lngLevel As Long, ByVal lngSubFolderLevel As Long, ByVal strTargetDirectory As String, ByVal strServerName As String, ByVal blnHideSamePermissions As Boolean, ByVal strDomainName As String) As Task
+        Return Task.Run(Sub()
+                            Dim lstFolders As New List(Of String)
+                            TraverseSubFolders(strTargetDirectory, lngSubFolderLevel - lngLevel, lstFolders)
+                            ProcessEffectiveFileFolders(lstFolders, strServerName, blnHideSamePermissions, strDomainName)
+                        End Sub)
+    End Function
+
+    ''' <summary>Only the sub-folders at level lngSubFolderLevel.</summary>
+    Private Function ProcessDirectoryForEffectiveFileOnlyLevelAsync(ByVal lngLevel As Long, ByVal lngSubFolderLevel As Long, ByVal strTargetDirectory As String, ByVal strServerName As String, ByVal blnHideSamePermissions As Boolean, ByVal strDomainName As String) As Task
+        Return Task.Run(Sub()
+                            Dim lstFolders As New List(Of String)
+                            Subfolderlevel = CInt(lngSubFolderLevel)
+                            TraverseSubFoldersOnlyOn(strTargetDirectory, CInt(lngLevel), lstFolders)
+                            ProcessEffectiveFileFolders(lstFolders, strServerName, blnHideSamePermissions, strDomainName)
+                        End Sub)
+    End Function
+
+    ''' <summary>The sub-folders below level lngSubFolderLevel.</summary>
+    Private Function ProcessDirectoryForEffectiveFileAfterLevelAsync(ByVal lngLevel As Long, ByVal lngSubFolderLevel As Long, ByVal strTargetDirectory As String, ByVal strServerName As String, ByVal blnHideSamePermissions As Boolean, ByVal strDomainName As String) As Task
+        Return Task.Run(Sub()
+                            Dim lstFolders As New List(Of String)
+                            Subfolderlevel = CInt(lngSubFolderLevel)
+                            TraverseSubFoldersAfter(strTargetDirectory, CInt(lngLevel), lstFolders)
+                            ProcessEffectiveFileFolders(lstFolders, strServerName, blnHideSamePermissions, strDomainName)
+                        End Sub)
+    End Function
+
+    ''' <summary>The leaf folders (those without sub-folders) under the folder.</summary>
+    Private Function ProcessDirectoryForEffectiveFileLeafLevelAsync(ByVal lngLevel As Long, ByVal lngSubFolderLevel As Long, ByVal strTargetDirectory As String, ByVal strServerName As String, ByVal blnHideSamePermissions As Boolean, ByVal strDomainName As String) As Task
+        Return Task.Run(Sub()
+                            Dim lstFolders As New List(Of String)
+                            TraverseSubFoldersOnLeaf(strTargetDirectory, lstFolders)
+                            ProcessEffectiveFileFolders(lstFolders, strServerName, blnHideSamePermissions, strDomainName)
+                        End Sub)
+    End Function
 End Class
