@@ -120,4 +120,22 @@ Public Class AuditorTests
         Assert.Equal("This folder and subfolders", objReports.GetApplyTo(1, 1, strFolder))
     End Sub
 
+    <Fact>
+    Public Sub GridHeaderShowsOnlyTheChosenCriteriaColumns()
+        NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess
+        Dim objData As New DataHandler()
+        objData.GStr_Path = NewDataFolder()
+        objData.GStr_Resource = "Reports"
+        objData.CheckDb("Reports")
+        objData.GStr_Tab = "Reports-Report2"
+        Dim objReports As New Reports()
+        objReports.GObj_DataHandler = objData
+        Dim objConnection As Object = CreateObject("ADODB.Connection")
+        objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objData.DbName("Reports"))
+        objConnection.Execute("Insert into tblReportConfig (ReportID, Name) values ('Report2', 'Service Pack')")
+        objConnection.Close()
+
+        Assert.Equal(vbTab & "Domain" & vbTab & "Server Name" & vbTab & "Service Pack", objReports.GetGridHeader)
+    End Sub
+
 End Class
