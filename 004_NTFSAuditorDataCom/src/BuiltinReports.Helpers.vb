@@ -1766,4 +1766,12 @@ Partial Public Class BuiltinReports
                             ProcessEffectiveFileFolders(lstFolders, strServerName, blnHideSamePermissions, strDomainName)
                         End Sub)
     End Function
+
+    ''' <summary>
+    ''' The export comparison's count of compared folders (its parity alternates the rows' colour
+    ''' type) and the two working tables it empties after each folder.
+    ''' </summary>
+    Private intCompareCount As Integer
+    Private dtTable_M As New DataTable
+    Private dtTable_D As New DataTable
 End Class
