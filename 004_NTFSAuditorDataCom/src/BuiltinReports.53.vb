@@ -42,7 +42,7 @@ Partial Public Class BuiltinReports
                                 ' list has something. If both are empty, the fallback below does
                                 ' not fire either, so the SID gets no inherited row.
                                 If PresentBaseInheritedPermissions.Count > 0 OrElse thisFilepresentSuccess.Count > 0 Then
-                                    WriteDataToReportTable(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.SUCCESS_ONLY, BuiltinReports.YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.SUCCESS_ONLY, BuiltinReports.YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                                     ' Marks the inherited row as written so the fallback below
                                     ' cannot add a second row for the same SID.
                                     SetOneTime = True
@@ -55,7 +55,7 @@ Partial Public Class BuiltinReports
                     ' advanced lists are still empty and the row carries basic permissions only.
                     If SetOneTimeConstant = True Or SetOneTimeALL = True Then
                         If PresentBaseInheritedPermissions.Count > 0 = True AndAlso SetOneTime = False Then
-                            WriteDataToReportTable(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.SUCCESS_ONLY, BuiltinReports.YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                            StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.SUCCESS_ONLY, BuiltinReports.YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                         End If
                     End If
                     ' Cleared so the inherited advanced results do not carry into the
@@ -75,7 +75,7 @@ Partial Public Class BuiltinReports
                                     ' All four base and extra lists are passed for every row; only
                                     ' the YES/NO flag and the inheritance marker differ from the
                                     ' inherited row.
-                                    WriteDataToReportTable(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.SUCCESS_ONLY, BuiltinReports.NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.SUCCESS_ONLY, BuiltinReports.NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
 
                                     ' Prevents the not-inherited fallback below from writing a
                                     ' duplicate row.
@@ -89,7 +89,7 @@ Partial Public Class BuiltinReports
                     If SetOneTimeNIConstant = True Or SetOneTimeALL = True Then
                         If PresentBaseNotInheritedPermissions.Count > 0 AndAlso SetOneTimeNI = False Then
 
-                            WriteDataToReportTable(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.SUCCESS_ONLY, BuiltinReports.NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                            StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.SUCCESS_ONLY, BuiltinReports.NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                         End If
                     End If
                 ' Same one-row-per-inheritance rule as the success branch, with rows labelled
@@ -102,7 +102,7 @@ Partial Public Class BuiltinReports
                             If SetOneTimeConstant = True Or SetOneTimeALL = True Then
                                 If PresentBaseInheritedPermissions.Count > 0 OrElse thisFilepresentSuccess.Count > 0 Then
 
-                                    WriteDataToReportTable(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                                     SetOneTime = True
                                 End If
                             End If
@@ -111,7 +111,7 @@ Partial Public Class BuiltinReports
                     If SetOneTimeConstant = True Or SetOneTimeALL = True Then
                         If PresentBaseInheritedPermissions.Count > 0 AndAlso SetOneTime = False Then
 
-                            WriteDataToReportTable(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                            StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                         End If
                     End If
                     ' Cleared so the inherited failure results are not written into the
@@ -125,7 +125,7 @@ Partial Public Class BuiltinReports
                             SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, PresentHoldingAdvancedPermission, thisFilepresentSuccess, thisFilepresentSuccessNotInherited)
                             If SetOneTimeNIConstant = True Or SetOneTimeALL = True Then
                                 If PresentBaseNotInheritedPermissions.Count > 0 OrElse thisFilepresentSuccess.Count > 0 Then
-                                    WriteDataToReportTable(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                                     SetOneTimeNI = True
                                 End If
                             End If
@@ -133,7 +133,7 @@ Partial Public Class BuiltinReports
                     End If
                     If SetOneTimeNIConstant = True Or SetOneTimeALL = True Then
                         If PresentBaseNotInheritedPermissions.Count > 0 = True AndAlso SetOneTimeNI = False Then
-                            WriteDataToReportTable(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                            StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.NO, ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                         End If
                     End If
             End Select
@@ -323,7 +323,7 @@ Partial Public Class BuiltinReports
                                 ' A row is written when either the basic or the advanced inherited
                                 ' list is non-empty. With both empty, no inherited row is written.
                                 If PresentBaseInheritedPermissions.Count > 0 OrElse thisFilepresentSuccess.Count > 0 Then
-                                    WriteDataToReportTable(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.SUCCESS_ONLY, BuiltinReports.YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.SUCCESS_ONLY, BuiltinReports.YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                                     ' Stops the fallback below from writing a second inherited
                                     ' row.
                                     SetOneTime = True
@@ -335,7 +335,7 @@ Partial Public Class BuiltinReports
                     ' basic inherited permissions only.
                     If SetOneTimeConstant = True Or SetOneTimeALL = True Then
                         If PresentBaseInheritedPermissions.Count > 0 AndAlso SetOneTime = False Then
-                            WriteDataToReportTable(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.SUCCESS_ONLY, BuiltinReports.YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                            StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.SUCCESS_ONLY, BuiltinReports.YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
 
                         End If
                     End If
@@ -350,7 +350,7 @@ Partial Public Class BuiltinReports
                             If SetOneTimeNIConstant = True Or SetOneTimeALL = True Then
                                 If PresentBaseNotInheritedPermissions.Count > 0 OrElse thisFilepresentSuccess.Count > 0 Then
 
-                                    WriteDataToReportTable(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.SUCCESS_ONLY, BuiltinReports.NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.SUCCESS_ONLY, BuiltinReports.NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
 
                                     ' Stops the not-inherited fallback from writing a duplicate
                                     ' row.
@@ -363,7 +363,7 @@ Partial Public Class BuiltinReports
                     ' cleared and not refilled.
                     If SetOneTimeNIConstant = True Or SetOneTimeALL = True Then
                         If PresentBaseNotInheritedPermissions.Count > 0 AndAlso SetOneTimeNI = False Then
-                            WriteDataToReportTable(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.SUCCESS_ONLY, BuiltinReports.NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                            StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.SUCCESS_ONLY, BuiltinReports.NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                         End If
                     End If
                 Case BuiltinReports.FAILURE
@@ -373,7 +373,7 @@ Partial Public Class BuiltinReports
                             SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, PresentHoldingAdvancedPermission, thisFilepresentSuccess, thisFilepresentSuccessNotInherited)
                             If SetOneTimeConstant = True Or SetOneTimeALL = True Then
                                 If PresentBaseInheritedPermissions.Count > 0 OrElse thisFilepresentSuccess.Count > 0 Then
-                                    WriteDataToReportTable(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
 
                                     SetOneTime = True
                                 End If
@@ -382,7 +382,7 @@ Partial Public Class BuiltinReports
                     End If
                     If SetOneTimeConstant = True Or SetOneTimeALL = True Then
                         If PresentBaseInheritedPermissions.Count > 0 AndAlso SetOneTime = False Then
-                            WriteDataToReportTable(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                            StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
 
                         End If
                     End If
@@ -397,7 +397,7 @@ Partial Public Class BuiltinReports
                             SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, PresentHoldingAdvancedPermission, thisFilepresentSuccess, thisFilepresentSuccessNotInherited)
                             If SetOneTimeNIConstant = True Or SetOneTimeALL = True Then
                                 If PresentBaseNotInheritedPermissions.Count > 0 OrElse thisFilepresentSuccess.Count > 0 Then
-                                    WriteDataToReportTable(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                                     SetOneTimeNI = True
                                 End If
                             End If
@@ -405,7 +405,7 @@ Partial Public Class BuiltinReports
                     End If
                     If SetOneTimeNIConstant = True Or SetOneTimeALL = True Then
                         If PresentBaseNotInheritedPermissions.Count > 0 AndAlso SetOneTimeNI = False Then
-                            WriteDataToReportTable(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                            StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                         End If
                     End If
                 ' All rows are labelled ALL_ONLY and follow the same inherited and not-inherited
@@ -417,7 +417,7 @@ Partial Public Class BuiltinReports
                             SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, PresentHoldingAdvancedPermission, thisFilepresentSuccess, thisFilepresentSuccessNotInherited)
                             If SetOneTimeConstant = True Or SetOneTimeALL = True Then
                                 If PresentBaseInheritedPermissions.Count > 0 OrElse thisFilepresentSuccess.Count > 0 Then
-                                    WriteDataToReportTable(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.ALL_ONLY, BuiltinReports.YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.ALL_ONLY, BuiltinReports.YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                                     SetOneTime = True
                                 End If
                             End If
@@ -425,7 +425,7 @@ Partial Public Class BuiltinReports
                     End If
                     If SetOneTimeConstant = True Or SetOneTimeALL = True Then
                         If PresentBaseInheritedPermissions.Count > 0 AndAlso SetOneTime = False Then
-                            WriteDataToReportTable(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.ALL_ONLY, BuiltinReports.YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                            StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.ALL_ONLY, BuiltinReports.YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                         End If
                     End If
                     ' Cleared so inherited All results do not reach the not-inherited All row.
@@ -438,7 +438,7 @@ Partial Public Class BuiltinReports
                             SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, PresentHoldingAdvancedPermission, thisFilepresentSuccess, thisFilepresentSuccessNotInherited)
                             If SetOneTimeNIConstant = True Or SetOneTimeALL = True Then
                                 If PresentBaseNotInheritedPermissions.Count > 0 OrElse thisFilepresentSuccess.Count > 0 Then
-                                    WriteDataToReportTable(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.ALL_ONLY, BuiltinReports.NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                                    StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.ALL_ONLY, BuiltinReports.NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                                     SetOneTimeNI = True
                                 End If
                             End If
@@ -446,7 +446,7 @@ Partial Public Class BuiltinReports
                     End If
                     If SetOneTimeNIConstant = True Or SetOneTimeALL = True Then
                         If PresentBaseNotInheritedPermissions.Count > 0 AndAlso SetOneTimeNI = False Then
-                            WriteDataToReportTable(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.ALL_ONLY, BuiltinReports.NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                            StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, thisFilepresentSuccess, thisFilepresentSuccessNotInherited, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.ALL_ONLY, BuiltinReports.NO, ObjectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                         End If
                     End If
 
