@@ -5,11 +5,15 @@ Imports System.Management.Automation.Runspaces
 Namespace NTFSAuditorDynamicAccesscontrol
     ''' <summary>
     ''' The DAC reports' reads of central access policies and rules from Active Directory and of the
-    ''' policy applied to a folder (GetAppliedCAPonFolders, the manager's own GetDAC read), through
+    ''' policy applied to a folder (GetAppliedCAPonFolders, handed on to the manager's own GetDAC read), through
     ''' the ActiveDirectory module and Get-Acl in PowerShell.
     ''' </summary>
     Public Class BuildinReportsDAC
-        Inherits NTFSManagerDataCom.DynamicAccessControl.GetDAC
+
+        ' The manager's part (020) references this one, so its GetDAC is reached by name.
+        Public Sub GetAppliedCAPonFolders(ByVal FolderPath As String, ByRef AppliedCAP As String)
+            CreateObject("NTFSManagerDataCom.DynamicAccessControl.GetDAC").GetAppliedCAPonFolders(FolderPath, AppliedCAP)
+        End Sub
 
         ''' <summary>
         ''' Each central access policy known to the domain controller (or the domain of the folder)
