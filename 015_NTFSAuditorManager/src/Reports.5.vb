@@ -372,14 +372,4 @@ Partial Public Class Reports
             Tables = CType(VB6.CopyArray(varTab), String())
         End Get
     End Property
-    ''' <summary>
-    ''' The report window's column captions as a tab-led, tab-separated list. The auditor's
-    ''' report queries name their own columns, so there is no fixed list: the empty header makes
-    ''' FillDGrid/FillDGridSQL take the captions from the query's columns.
-    ''' </summary>
-    Public ReadOnly Property GetGridHeader() As String
-        Get
-            Return String.Empty
-        End Get
-    End Property
 End Class
