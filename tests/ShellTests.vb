@@ -60,7 +60,7 @@ Public Class ShellTests
         Return lstForms.Count > 0
     End Function
 
-    <Fact(Skip:="Under Mono the ModifyPermissions job (frmModifyPermissions as MDI child) does not come back; the tasks before it pass")>
+    <Fact(Skip:="Under Mono the Search Events job fails with 'Form cannot be added to the Controls collection that has a valid MDI parent'; the tasks before it pass")>
     Public Sub EveryRibbonTaskNameOpensItsJob()
         Dim strRibbon As String = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "023_NTFSSuiteRibbon", "src", "UserControl1.xaml.vb"))
         Dim lstWithoutJob As New List(Of String)

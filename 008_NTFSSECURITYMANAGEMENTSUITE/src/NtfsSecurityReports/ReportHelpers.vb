@@ -122,7 +122,10 @@ Partial Module ReportHelpers
     Public Const EVAL_RECORD_COUNT As Long = 10
 
     Public Const adExecuteNoRecords As Short = &H80
-    Public Declare Function LockWindowUpdate Lib "user32" (ByVal hwndLock As Integer) As Integer
+    ' The same user32 call as mGlob's, which also runs on where user32 is absent.
+    Public Function LockWindowUpdate(ByVal hwndLock As Integer) As Integer
+        Return mGlob.LockWindowUpdate(hwndLock)
+    End Function
     Public Declare Function SetParent Lib "user32" (ByVal hWndChild As Integer, ByVal hWndNewParent As Integer) As Integer
     ''' <summary>
     ''' The A aliases marshal strings as ANSI. The two overloads differ only in how lParam is passed
