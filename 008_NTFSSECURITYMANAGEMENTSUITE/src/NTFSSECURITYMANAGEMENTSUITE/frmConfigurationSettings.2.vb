@@ -48,7 +48,7 @@ Partial Class frmConfigurationSettings
         End Set
     End Property
 
-    Private Sub OkButtonClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles OK_Button.Click
+    Private Sub OkButtonClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles SaveButton.Click
         Dim blnSQL As Boolean, blnChanged As Boolean
         Try
             If EnableOptionRadio.Checked Then
@@ -207,7 +207,7 @@ Partial Class frmConfigurationSettings
         End Try
     End Sub
 
-    Private Sub CancelButtonClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Cancel_Button.Click
+    Private Sub CancelButtonClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles CloseButton.Click
         Try
             ' Cancel is set explicitly so a ShowDialog caller sees it. The OK path does not set
             ' DialogResult in this class.

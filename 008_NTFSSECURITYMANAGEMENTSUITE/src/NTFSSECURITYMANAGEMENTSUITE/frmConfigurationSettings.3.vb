@@ -458,7 +458,7 @@ Partial Public Class frmConfigurationSettings
 
 #Region "Connection Settings"
 
-    Private Sub ConnectionMenuItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles ConMgrOptions.ItemClicked
+    Private Sub ConnectionMenuItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles SettingsToolStrip.ItemClicked
         Const ProcedureName As String = "ConMgrOptions_ItemClicked"
         Dim IsDomainConfigureChange As Boolean
         Try
