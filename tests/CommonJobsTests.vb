@@ -1,0 +1,107 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports NTFSSecurityManagementSuiteCommon
+Imports Xunit
+
+' 008, the main program's common jobs, each opened as the ribbon's dispatcher opens it and driven
+' through its own controls. The data folder is a temporary one, named by the configuration file
+' the program reads; the start's database check makes its databases.
+Public Class CommonJobsTests
+
+    Private Shared ReadOnly mShell As Assembly = Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NTFS Security Management Suite.exe"))
+    Private Const ANY As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
+
+    Private ReadOnly mDataFolder As String
+
+    Public Sub New()
+        Dim strRoot As String = Path.Combine(Path.GetTempPath(), "CommonJobsTests-" & Guid.NewGuid().ToString("N"))
+        mDataFolder = Path.Combine(strRoot, "Pelvera NTFS Security Management Suite")
+        Directory.CreateDirectory(Path.Combine(mDataFolder, "Settings"))
+        mGlob.CommonAppDataPath = strRoot
+        mGlob.CommonApplicationPath = Nothing
+        ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = mDataFolder
+        ProductConfiguration.ConfigurationManager.Serialize()
+        mGlob.CheckandCreateDatabaseSettings(SettingsFile, "MDB", True, "", "", 0, False, ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, "ShowAll", False, True, False, False)
+        ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
+        ADConnectionManager.EnumerationMode = 0
+        Shell("StartupModule", "CheckMDAC")
+    End Sub
+
+    Private ReadOnly Property SettingsFile As String
+        Get
+            Return Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml")
+        End Get
+    End Property
+
+    ''' <summary>A shared method of the program's module (its classes are Friend, so reached by name).</summary>
+    Private Shared Function Shell(ByVal strModule As String, ByVal strMethod As String, ByVal ParamArray objArgs() As Object) As Object
+        Return mShell.GetType("NtfsSecurityReports." & strModule).GetMethod(strMethod, ANY).Invoke(Nothing, objArgs)
+    End Function
+
+    ''' <summary>A control or field of a form by its name in the code.</summary>
+    Private Shared Function Field(ByVal objForm As Object, ByVal strName As String) As Object
+        Dim objProperty As PropertyInfo = objForm.GetType().GetProperty(strName, ANY)
+        If objProperty IsNot Nothing Then Return objProperty.GetValue(objForm)
+        Return objForm.GetType().GetField(strName, ANY).GetValue(objForm)
+    End Function
+
+    ''' <summary>
+    ''' Makes the main window, then runs the job: drive is called once on the first form of the
+    ''' given type the job shows (from inside its message loop); every other form shown (message
+    ''' boxes) is hidden, which ends its ShowDialog.
+    ''' </summary>
+    Private Shared Function RunJob(ByVal openJob As Action(Of Form), ByVal strFormType As String, ByVal drive As Action(Of Form)) As Form
+        mShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        Dim frmMain As Form = CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.MainForm")), Form)
+        frmMain.Show()
+        Dim blnDriven As Boolean = False
+        Dim tmrDrive As New Timer With {.Interval = 300}
+        AddHandler tmrDrive.Tick, Sub()
+                                      For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                          If frmOpen Is frmMain OrElse Not frmOpen.Visible Then Continue For
+                                          If Not blnDriven AndAlso frmOpen.GetType().Name = strFormType Then
+                                              blnDriven = True
+                                              drive(frmOpen)
+                                          ElseIf frmOpen.GetType().Name <> strFormType Then
+                                              frmOpen.Visible = False
+                                          End If
+                                      Next
+                                  End Sub
+        tmrDrive.Start()
+        Try
+            openJob(frmMain)
+        Finally
+            tmrDrive.Stop()
+        End Try
+        Assert.True(blnDriven, strFormType & " was not shown")
+        Return frmMain
+    End Function
+
+    <Fact>
+    Public Sub ConfigurationSettings_AreWrittenAndReadAtTheNextStart()
+        RunJob(Sub(frmMain) CObj(frmMain).RunRibbonTask("ConfigurationSettings"), "frmConfigurationSettings",
+               Sub(frmConfig)
+                   Field(frmConfig, "DisableOptionRadio").Checked = True
+                   Field(frmConfig, "DomainControllersCheckBox").Checked = False
+                   Field(frmConfig, "ServersCheckBox").Checked = True
+                   Field(frmConfig, "WorkstationsCheckBox").Checked = True
+                   Field(frmConfig, "ProfilePathTextBox").Text = "127.0.0.1"
+                   Field(frmConfig, "ProfileNameTextBox").Text = "auditor@example.test"
+                   Field(frmConfig, "SaveButton").PerformClick()
+               End Sub)
+
+        ' The next start reads them back.
+        Dim objArgs() As Object = {SettingsFile, 0}
+        Shell("StartupModule", "FindEnumMode", objArgs)
+        Assert.Equal(1, objArgs(1))
+        objArgs = {SettingsFile, True, False, False}
+        Shell("StartupModule", "FindEnumSettingsforAD", objArgs)
+        Assert.Equal({False, True, True}, {objArgs(1), objArgs(2), objArgs(3)})
+        Assert.Equal("MDB", Shell("StartupModule", "FindDatabase", SettingsFile, False, Nothing, Nothing, False))
+        objArgs = {"", ""}
+        Shell("ReportHelpers", "GetPreviousSettings", objArgs)
+        Assert.Equal({"127.0.0.1", "auditor@example.test"}, objArgs)
+    End Sub
+
+End Class
