@@ -104,4 +104,50 @@ Public Class CommonJobsTests
         Assert.Equal({"127.0.0.1", "auditor@example.test"}, objArgs)
     End Sub
 
+    ''' <summary>A report window as the export reads it: its grid is Grd1.</summary>
+    Public Class ReportWindow
+        Inherits Form
+        Public Grd1 As New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToAddRows = False}
+    End Class
+
+    <Theory>
+    <InlineData("CSV")>
+    <InlineData("HTML")>
+    <InlineData("XLS")>
+    Public Sub GridExport_WritesTheReportAndStopsAtTheEvaluationCap(ByVal strFormat As String)
+        Dim strExportFolder As String = mGlob.CurrentPath("Export", True)
+        Directory.CreateDirectory(strExportFolder)
+        mGlob.CheckEval(False, "NTFS Security Auditor", "4.1.0")
+        RunJob(Sub(frmMain)
+                   Dim frmReport As New ReportWindow With {.Text = "Share Permissions", .MdiParent = frmMain}
+                   frmReport.Grd1.Columns.Add("Account", "Account Name")
+                   frmReport.Grd1.Columns.Add("Rights", "Permissions")
+                   For i As Integer = 1 To 15
+                       frmReport.Grd1.Rows.Add("user" & i, "Full Control")
+                   Next
+                   frmReport.Show()
+                   frmMain.GetType().GetMethod("Export", ANY).Invoke(frmMain, Nothing)
+               End Sub, "ExportOptions",
+               Sub(frmOptions)
+                   Field(frmOptions, "cmbFileType").Text = strFormat
+                   Field(frmOptions, "txtPath").Text = strExportFolder
+                   Field(frmOptions, "txtFileName").Text = "Shares"
+                   Field(frmOptions, "chkExporttoTimeStampFolder").Checked = False
+                   Field(frmOptions, "cmdOk").PerformClick()
+               End Sub)
+
+        Dim strFile As String = Path.Combine(strExportFolder, "Shares." & strFormat)
+        Dim strText As String
+        If strFormat = "XLS" Then
+            Using objBook As DocumentFormat.OpenXml.Packaging.SpreadsheetDocument = DocumentFormat.OpenXml.Packaging.SpreadsheetDocument.Open(strFile, False)
+                strText = String.Join("|", objBook.WorkbookPart.WorksheetParts.SelectMany(Function(w) w.Worksheet.Descendants(Of DocumentFormat.OpenXml.Spreadsheet.Cell)()).Select(Function(c) c.InnerText))
+            End Using
+        Else
+            strText = File.ReadAllText(strFile)
+        End If
+        Assert.Contains("Account Name", strText)
+        Assert.Contains("user10", strText)
+        Assert.DoesNotContain("user11", strText)
+    End Sub
+
 End Class
