@@ -150,4 +150,45 @@ Public Class CommonJobsTests
         Assert.DoesNotContain("user11", strText)
     End Sub
 
+    ''' <summary>A Power Export task (standard) of the program's own TaskSettings.</summary>
+    Private Shared Function NewTask(ByVal strMode As String, ByVal strName As String) As Object
+        Dim objTask As Object = Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.TaskSettings"))
+        objTask.Mode = strMode
+        objTask.TaskName = strName
+        objTask.TaskType = 0
+        Return objTask
+    End Function
+
+    <Fact>
+    Public Sub PowerExportTask_SettingsAreStoredAndReloadedForEdit()
+        ' As the wizard's Finish keeps them: the report's export settings in the task's temporary
+        ' store, then moved to the task database.
+        Dim objTask As Object = NewTask("Create", "Weekly shares")
+        Shell("ReportHelpers", "MoveDataForTaskEx", "Temp", objTask)
+        Dim objExport As Object = Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.ExportSettings"))
+        objExport.Initialize()
+        objExport.ExportReport = True
+        objExport.ExportPath = "/srv/reports"
+        objExport.ExportFormat = "CSV"
+        objExport.EmailReport = True
+        objExport.SentAddress = "admin@example.test"
+        Shell("ReportHelpers", "SaveTaskReport", "Weekly shares", "Report211", "Share Permissions", objExport)
+        Shell("ReportHelpers", "MoveDataForTaskEx", "Source", objTask)
+
+        ' Editing loads the task back into the temporary store and opens the wizard on it.
+        Dim objEdit As Object = NewTask("Edit", "Weekly shares")
+        Shell("ReportHelpers", "MoveDataForTaskEx", "Temp", objEdit)
+        Dim objLoaded As Object = Nothing
+        RunJob(Sub(frmMain)
+                   Dim frmWizard As Form = CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.ReportWizardForm")), Form)
+                   CObj(frmWizard).gTaskSettings = objEdit
+                   frmWizard.ShowDialog()
+               End Sub, "ReportWizardForm",
+               Sub(frmWizard)
+                   objLoaded = Field(frmWizard, "SecondaryStep")
+                   frmWizard.Close()
+               End Sub)
+        Assert.Equal({"True", "/srv/reports", "CSV", "True", "admin@example.test"}, {CStr(objLoaded.ExportReport), objLoaded.ExportPath, objLoaded.ExportFormat, CStr(objLoaded.EmailReport), objLoaded.SentAddress})
+    End Sub
+
 End Class

@@ -91,7 +91,8 @@ Partial Module ReportHelpers
             objRs("Export Path").Value = objExport.ExportPath
             objRs("Export Format").Value = objExport.ExportFormat
             objRs("Print").Value = IIf(objExport.PrintReport, "Y", "N")
-            objRs("Printer").Value = objExport.PrinterName
+            ' No printer is kept as empty text: the move between the task stores quotes it as text.
+            objRs("Printer").Value = objExport.PrinterName & ""
             objRs("Email").Value = IIf(objExport.EmailReport, "Y", "N")
             objRs("Email Format").Value = objExport.EmailFormat
             objRs("To Address").Value = objExport.SentAddress
