@@ -6,7 +6,7 @@ Imports Xunit
 
 ' 008, the main program's common jobs, each opened as the ribbon's dispatcher opens it and driven
 ' through its own controls. The data folder is a temporary one, named by the configuration file
-' the program reads; the start's database check makes its databases.
+' the program reads; the start's database check and initialisation make its databases.
 Public Class CommonJobsTests
 
     Private Shared ReadOnly mShell As Assembly = Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NTFS Security Management Suite.exe"))
@@ -26,6 +26,7 @@ Public Class CommonJobsTests
         ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
         ADConnectionManager.EnumerationMode = 0
         Shell("StartupModule", "CheckMDAC")
+        Shell("StartupModule", "Initialize")
     End Sub
 
     Private ReadOnly Property SettingsFile As String
@@ -189,6 +190,41 @@ Public Class CommonJobsTests
                    frmWizard.Close()
                End Sub)
         Assert.Equal({"True", "/srv/reports", "CSV", "True", "admin@example.test"}, {CStr(objLoaded.ExportReport), objLoaded.ExportPath, objLoaded.ExportFormat, CStr(objLoaded.EmailReport), objLoaded.SentAddress})
+    End Sub
+
+    ''' <summary>The scheduled tasks' database of the list (the manager's, NTFSManagerInfo.src).</summary>
+    Private Shared Function OpenScheduleDatabase() As Object
+        Dim objConn As Object = Nothing
+        Dim objManager As Object = mShell.GetType("NtfsSecurityReports.StartupModule").GetField("Gobj_Manager_DataHandler", ANY).GetValue(Nothing)
+        Assert.True(mGlob.OpenConnection(objConn, objManager.DbName("Schedule")))
+        Return objConn
+    End Function
+
+    <Fact>
+    Public Sub ScheduledTasks_ATaskTheTaskSchedulerDoesNotKnowIsDroppedFromTheList()
+        ' A stored task (its row in tblScheduleMain). There is no Task Scheduler here, so the
+        ' schedule component cannot find its job.
+        Dim objConn As Object = OpenScheduleDatabase()
+        objConn.Execute("INSERT INTO [tblScheduleMain] ([TaskName], [TaskType]) VALUES ('Weekly grant', 'G')")
+        objConn.Close()
+
+        Dim lstListed As New List(Of String)
+        RunJob(Sub(frmMain) CObj(frmMain).RunRibbonTask("ScheduledTasksManager"), "frmScheduleTask",
+               Sub(frmTasks)
+                   ' Xvfb has no window manager to activate the dialog; its list loads on activation.
+                   GetType(Form).GetMethod("OnActivated", ANY).Invoke(frmTasks, {EventArgs.Empty})
+                   For Each objNode As TreeNode In CType(Field(frmTasks, "tvwEnterprise"), TreeView).Nodes(0).Nodes
+                       lstListed.Add(objNode.Text)
+                   Next
+                   frmTasks.Close()
+               End Sub)
+
+        Assert.Empty(lstListed)
+        Dim objRs As Object = Nothing
+        objConn = OpenScheduleDatabase()
+        objRs = objConn.Execute("SELECT [TaskName] FROM [tblScheduleMain]")
+        Assert.True(objRs.EOF)
+        objConn.Close()
     End Sub
 
 End Class
