@@ -107,17 +107,21 @@ Namespace NTFSSecSuiteScheduleMgr
             End Get
         End Property
 
+        ''' <summary>The date part (yyyy-MM-dd) of a boundary.</summary>
+        Private Shared Function DateOf(ByVal value As Object) As String
+            Dim b As String = Boundary(value)
+            Return If(b.Length >= 10, b.Substring(0, 10), b)
+        End Function
+
         Public ReadOnly Property StartDate As String
             Get
-                Dim b As String = Boundary(_trigger.StartBoundary)
-                Return If(b.Length >= 10, b.Substring(0, 10), b)
+                Return DateOf(_trigger.StartBoundary)
             End Get
         End Property
 
         Public ReadOnly Property EndDate As String
             Get
-                Dim b As String = Boundary(_trigger.EndBoundary)
-                Return If(b.Length >= 10, b.Substring(0, 10), b)
+                Return DateOf(_trigger.EndBoundary)
             End Get
         End Property
 

@@ -92,10 +92,7 @@ Partial Friend Class PowerExportForm
 
     ''' <summary>The hidden report list of the task, as saved.</summary>
     Private Sub InsertToListSettingsOptionsTable(ByVal objCombo As ComboBox, ByVal blnCancelled As Boolean, ByVal strTaskName As String, ByVal blnCustomData As Boolean)
-        objCombo.Items.Clear()
-        For Each strID As String In ReportHelpers.GetTaskReports(Trim(TxtTaskName.Text))
-            objCombo.Items.Add(strID)
-        Next
+        ReportHelpers.LoadTaskReportList(objCombo, Trim(TxtTaskName.Text))
     End Sub
 
     ''' <summary>The saved share scan profiles of the shares page.</summary>
@@ -129,14 +126,8 @@ Partial Friend Class PowerExportForm
 
     ''' <summary>Keeps the export page's choices and lists the task on the summary page.</summary>
     Private Sub ConstructExportMessage()
-        _exportState.ExportReport = ChkExport.Checked
-        _exportState.ExportPath = txtExportPath.Text
-        _exportState.ExportFormat = cbofileformat.Text
-        _exportState.EmailReport = chkemail.Checked
-        _exportState.EmailFormat = cbofileformat.Text
-        _exportState.SentAddress = txttoaddress.Text
+        ReportHelpers.StoreExportPage(_exportState, ChkExport, txtExportPath, cbofileformat, chkemail, txttoaddress, chkcompress)
         _exportState.MailSubject = _additionalMailSettings.txtMailSubject.Text
-        _exportState.ISZIP = chkcompress.Checked
         lblTaskName.Text = Trim(TxtTaskName.Text)
         lblRunAs.Text = txtRunas.Text
         lblReportType.Text = "Security Vulnerabilities"

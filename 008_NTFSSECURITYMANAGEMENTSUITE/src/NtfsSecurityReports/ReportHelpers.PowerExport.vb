@@ -164,6 +164,23 @@ Partial Module ReportHelpers
         Return lstReports
     End Function
 
+    ''' <summary>The export page of a Power Export form, kept in the task's export settings.</summary>
+    Public Sub StoreExportPage(ByVal objSettings As ExportSettings, ByVal chkExport As CheckBox, ByVal txtPath As TextBox, ByVal cboFormat As ComboBox, ByVal chkMail As CheckBox, ByVal txtTo As TextBoxBase, ByVal chkZip As CheckBox)
+        objSettings.ExportReport = chkExport.Checked
+        objSettings.ExportPath = txtPath.Text
+        objSettings.ExportFormat = cboFormat.Text
+        objSettings.EmailReport = chkMail.Checked
+        objSettings.EmailFormat = cboFormat.Text
+        objSettings.SentAddress = txtTo.Text
+        objSettings.ISZIP = chkZip.Checked
+    End Sub
+
+    ''' <summary>The task's saved reports in the Power Export form's (hidden) report list.</summary>
+    Public Sub LoadTaskReportList(ByVal objCombo As ComboBox, ByVal strTaskName As String)
+        objCombo.Items.Clear()
+        objCombo.Items.AddRange(GetTaskReports(strTaskName).ToArray())
+    End Sub
+
     ''' <summary>
     ''' The report's "do not display identical permissions" choice ("Y"/"N") in its row of
     ''' tblFolderPermReportLevelOptions of the task database.

@@ -231,10 +231,7 @@ Partial Friend Class ReportWizardForm
 
     ''' <summary>The hidden report list of the task, as saved.</summary>
     Private Sub LoadTaskReports(ByVal objCombo As ComboBox, ByVal blnCancelled As Boolean, ByVal strTaskName As String, ByVal blnCustomData As Boolean)
-        objCombo.Items.Clear()
-        For Each strID As String In ReportHelpers.GetTaskReports(Trim(TxtTaskName.Text))
-            objCombo.Items.Add(strID)
-        Next
+        ReportHelpers.LoadTaskReportList(objCombo, Trim(TxtTaskName.Text))
     End Sub
 
     ''' <summary>The default field list of a permission report (and its column names in Fields).</summary>
@@ -390,13 +387,7 @@ Partial Friend Class ReportWizardForm
 
     ''' <summary>The export page's choices, kept in the task's export settings.</summary>
     Private Sub StoreExportSettings(ByVal objSettings As ExportSettings)
-        objSettings.ExportReport = ChkExport.Checked
-        objSettings.ExportPath = txtExportPath.Text
-        objSettings.ExportFormat = cbofileformat.Text
-        objSettings.EmailReport = chkemail.Checked
-        objSettings.EmailFormat = cbofileformat.Text
-        objSettings.SentAddress = txttoaddress.Text
-        objSettings.ISZIP = chkcompress.Checked
+        ReportHelpers.StoreExportPage(objSettings, ChkExport, txtExportPath, cbofileformat, chkemail, txttoaddress, chkcompress)
     End Sub
 
     Private Function LoadDefaultSchedule(ByVal objTask As ReportSettings) As Boolean
