@@ -85,24 +85,27 @@ Namespace Global.Pelvera.Windows.Application.UI
         End Property
 
         ''' <summary>The current page's transitions; a page without them allows Next, Back and Cancel.</summary>
+        Private ReadOnly Property CurrentTransition As IWizardViewTransition
+            Get
+                Return TryCast(CurrentView, IWizardViewTransition)
+            End Get
+        End Property
+
         Public ReadOnly Property CanMoveBack As Boolean
             Get
-                Dim objTransition As IWizardViewTransition = TryCast(CurrentView, IWizardViewTransition)
-                Return mCurrent IsNot Nothing AndAlso mCurrent.Previous IsNot Nothing AndAlso (objTransition Is Nothing OrElse objTransition.SupportsBack)
+                Return mCurrent IsNot Nothing AndAlso mCurrent.Previous IsNot Nothing AndAlso (CurrentTransition Is Nothing OrElse CurrentTransition.SupportsBack)
             End Get
         End Property
 
         Public ReadOnly Property CanMoveNext As Boolean
             Get
-                Dim objTransition As IWizardViewTransition = TryCast(CurrentView, IWizardViewTransition)
-                Return mCurrent IsNot Nothing AndAlso mCurrent.Next IsNot Nothing AndAlso (objTransition Is Nothing OrElse objTransition.SupportsNext)
+                Return mCurrent IsNot Nothing AndAlso mCurrent.Next IsNot Nothing AndAlso (CurrentTransition Is Nothing OrElse CurrentTransition.SupportsNext)
             End Get
         End Property
 
         Public ReadOnly Property CanFinish As Boolean
             Get
-                Dim objTransition As IWizardViewTransition = TryCast(CurrentView, IWizardViewTransition)
-                Return objTransition IsNot Nothing AndAlso objTransition.SupportsFinish
+                Return CurrentTransition IsNot Nothing AndAlso CurrentTransition.SupportsFinish
             End Get
         End Property
 
