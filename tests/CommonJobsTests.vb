@@ -12,16 +12,9 @@ Public Class CommonJobsTests
     Private Shared ReadOnly mShell As Assembly = Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NTFS Security Management Suite.exe"))
     Private Const ANY As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
 
-    Private ReadOnly mDataFolder As String
-
     Public Sub New()
-        Dim strRoot As String = Path.Combine(Path.GetTempPath(), "CommonJobsTests-" & Guid.NewGuid().ToString("N"))
-        mDataFolder = Path.Combine(strRoot, "Pelvera NTFS Security Management Suite")
-        Directory.CreateDirectory(Path.Combine(mDataFolder, "Settings"))
-        mGlob.CommonAppDataPath = strRoot
-        mGlob.CommonApplicationPath = Nothing
-        ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = mDataFolder
-        ProductConfiguration.ConfigurationManager.Serialize()
+        ' A temporary data folder, named by the configuration file, as the shell's tests make theirs.
+        Dim objDataFolder As New ShellTests()
         mGlob.CheckandCreateDatabaseSettings(SettingsFile, "MDB", True, "", "", 0, False, ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, "ShowAll", False, True, False, False)
         ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
         ADConnectionManager.EnumerationMode = 0
