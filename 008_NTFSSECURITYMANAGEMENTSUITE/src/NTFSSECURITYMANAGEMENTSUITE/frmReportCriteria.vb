@@ -285,7 +285,7 @@ Public Class frmReportCriteria
         ReportHelpers.LockWindowUpdate(Me.Handle.ToInt32)
 
         Me.HostSharesTree.Nodes.Clear()
-        If vListenerSettingsCol.Count > 0 Then
+        If vListenerSettingsCol IsNot Nothing AndAlso vListenerSettingsCol.Count > 0 Then
 
             'Specified for share name access and attempts which is more generic way further
             If m_eSelectedEvent = ReportHelpers.AuditReportType.ShareAllChanges Then
