@@ -60,19 +60,25 @@ Public Class ShellTests
         Return lstForms.Count > 0
     End Function
 
-    <Fact(Skip:="Under Mono the Search Events job fails with 'Form cannot be added to the Controls collection that has a valid MDI parent'; the tasks before it pass")>
+    <Fact>
     Public Sub EveryRibbonTaskNameOpensItsJob()
         Dim strRibbon As String = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "023_NTFSSuiteRibbon", "src", "UserControl1.xaml.vb"))
         Dim lstWithoutJob As New List(Of String)
         Dim frmMain As Form = Nothing
+        Dim strTask As String = Nothing
+        ' As the program's UnhandledException handler: an error a job leaves unhandled is kept and the
+        ' program runs on. A Windows API call Mono lacks (user32) counts as the job reached.
+        Dim hndError As New Threading.ThreadExceptionEventHandler(Sub(o, ev) If Not TypeOf ev.Exception Is EntryPointNotFoundException Then lstWithoutJob.Add(strTask & ": " & ev.Exception.Message))
+        AddHandler Application.ThreadException, hndError
         ' The program's start makes My.Forms first (My.Forms.MainForm), before any form type that
         ' Mono cannot load is touched.
         mShell.GetType("My.MyProject").GetProperty("Forms", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
 
         For Each objTask As Match In Regex.Matches(strRibbon, "MyControlEventArgs\(\w+, \w+, \w+, ""([^""]+)""\)")
-            Dim strTask As String = objTask.Groups(1).Value
-            ' These two only fold and unfold the ribbon.
-            If strTask = "Collapsed" OrElse strTask = "Expanded" Then Continue For
+            strTask = objTask.Groups(1).Value
+            ' These two only fold and unfold the ribbon. Event Settings gets its job with branch j11:
+            ' take it off this line then.
+            If strTask = "Collapsed" OrElse strTask = "Expanded" OrElse strTask = "Event Settings" Then Continue For
             If frmMain Is Nothing OrElse frmMain.IsDisposed Then
                 frmMain = CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.MainForm")), Form)
                 frmMain.Show()
@@ -88,13 +94,17 @@ Public Class ShellTests
                 ' The job was reached, and needs a type Mono lacks (System.Activities for the DAC forms).
                 blnOpened = True
             End Try
-            blnOpened = HideOpenedForms(frmMain) Or blnOpened Or frmMain.IsDisposed OrElse Not frmMain.Visible
+            blnOpened = HideOpenedForms(frmMain) Or blnOpened Or frmMain.IsDisposed
             For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot frmMain).ToList()
                 frmOpen.Dispose()
             Next
             tmrClose.Stop()
-            If Not blnOpened Then lstWithoutJob.Add(strTask)
+            ' Only Exit closes the main window.
+            If Not blnOpened OrElse frmMain.IsDisposed <> (strTask = "Exit") Then lstWithoutJob.Add(strTask)
+            ' Mono leaves the owner disabled when a modal dialog is hidden instead of closed.
+            frmMain.Enabled = True
         Next
+        RemoveHandler Application.ThreadException, hndError
 
         Assert.Empty(lstWithoutJob)
     End Sub
