@@ -15,9 +15,10 @@ Partial Friend Class MainForm
 
     ''' <summary>
     ''' Runs the DAC permission wizard and, unless it was cancelled, opens the built-in report as an
-    ''' MDI child of this window. Errors are only logged; the user sees no message.
+    ''' MDI child of this window. Errors are only logged; the user sees no message. An action-pane
+    ''' report node (ActionNode) chooses its report, and the wizard skips its report step.
     ''' </summary>
-    Private Sub ShowDacReports()
+    Private Sub ShowDacReports(Optional ByVal ActionNode As TreeNode = Nothing)
         Dim objReportSelectionInfo As NTFSSECURITYMANAGEMENTSUITE.BuiltinReportSelectionInfo = Nothing
         Dim objBRNew As AuditInfoSelection = Nothing
         Dim objFrmDACWizardAudit As NTFSSECURITYMANAGEMENTSUITE.frmDACWizardForPermission = Nothing
@@ -61,6 +62,11 @@ Partial Friend Class MainForm
             objReportSelectionInfo.IsDialogCancelled = True
             objFrmDACWizardAudit.BRSelectionInfoObject = objReportSelectionInfo
             objFrmDACWizardAudit.IsInputFromActionPane = False
+            If ActionNode IsNot Nothing Then
+                objReportSelectionInfo.ReportName = ActionNode.Text
+                objReportSelectionInfo.ReportKey = ActionNode.Name
+                objFrmDACWizardAudit.IsInputFromActionPane = True
+            End If
             objFrmDACWizardAudit.ShowDialog()
             objFrmDACWizardAudit = Nothing
             If objReportSelectionInfo.IsDialogCancelled = False Then

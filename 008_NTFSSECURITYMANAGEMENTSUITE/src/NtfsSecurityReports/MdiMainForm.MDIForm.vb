@@ -30,6 +30,10 @@ Partial Friend Class MainForm
         End If
     End Sub
 
+    Private Sub btnEvntVwrPane_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnEvntVwrPane.Click
+        ShowEventViewerPanel()
+    End Sub
+
     Private Sub FocusAddressControl(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' The address bar takes focus only when no MDI child is active, and only if it is not
         ' already focused.
@@ -38,7 +42,11 @@ Partial Friend Class MainForm
         End If
     End Sub
 
-    Private Sub RunSecurityVulnerabilitiesReport()
+    ''' <summary>
+    ''' An action-pane report node (ActionNode) chooses its report, and the wizard skips its report
+    ''' step.
+    ''' </summary>
+    Private Sub RunSecurityVulnerabilitiesReport(Optional ByVal ActionNode As TreeNode = Nothing)
         Dim r_info As BuiltinReportSelectionInfo = Nothing
         Dim _frmsvreports As frmVulnerabilitiesReports = Nothing
 
@@ -55,6 +63,11 @@ Partial Friend Class MainForm
             _frmSVWizard.SVSelectionInfoObject = r_info
 
             _frmSVWizard.IsInputFromActionPane = False
+            If ActionNode IsNot Nothing Then
+                r_info.ReportName = ActionNode.Text
+                r_info.ReportKey = ActionNode.Name
+                _frmSVWizard.IsInputFromActionPane = True
+            End If
             _frmSVWizard.ShowDialog()
             _frmSVWizard = Nothing
 

@@ -190,18 +190,22 @@ Partial Friend Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Opens the report flow of the action-pane node: its own Tag or its parent's names the
-    ''' group (BR built-in, DR/dacrpt DAC, SV/svrpt security vulnerabilities).
+    ''' Opens the report flow of the action-pane node's Tag: a group (BR built-in, DR DAC, SV
+    ''' security vulnerabilities) opens its wizard, a report (dacrpt, svrpt) opens it on that report.
     ''' </summary>
     Private Sub mnuActionExecute_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles cmnuActionOpen.Click, cmdOpen.Click
         If TvwActionStandard.SelectedNode Is Nothing Then Exit Sub
         Select Case CStr(TvwActionStandard.SelectedNode.Tag)
             Case "BR"
                 ShowStandardDomainReport()
-            Case "DR", "dacrpt"
+            Case "DR"
                 ShowDacReports()
-            Case "SV", "svrpt"
+            Case "dacrpt"
+                ShowDacReports(TvwActionStandard.SelectedNode)
+            Case "SV"
                 RunSecurityVulnerabilitiesReport()
+            Case "svrpt"
+                RunSecurityVulnerabilitiesReport(TvwActionStandard.SelectedNode)
         End Select
     End Sub
 

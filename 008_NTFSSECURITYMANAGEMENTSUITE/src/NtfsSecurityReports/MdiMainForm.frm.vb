@@ -421,7 +421,19 @@ Partial Class MainForm
     End Sub
 
 
-    Private Sub picExplorerBarTB_Click(sender As System.Object, e As System.EventArgs) Handles pbAutoHide.Click
+    ''' <summary>
+    ''' The reports (action) pane opens from the status bar's Show Reports Pane button and the Reports
+    ''' button of its tool strip, and closes from its close button and context menu.
+    ''' </summary>
+    Private Sub ShowActionPane(sender As System.Object, e As System.EventArgs) Handles btnShowReportsPane.Click, tlpShowActionFrame.Click
+        fraActionPane.Visible = True
+    End Sub
+
+    Private Sub HideActionPane(sender As System.Object, e As System.EventArgs) Handles pbClose.Click, cmnuActionClose.Click
+        fraActionPane.Visible = False
+    End Sub
+
+    Private Sub picExplorerBarTB_Click(sender As System.Object, e As System.EventArgs) Handles pbAutoHide.Click, cmnuActionAutoHide.Click
 
         ' _autoHideEnabled2 True means unpinned (auto-hide). The new mode is saved so it applies
         ' next time.
