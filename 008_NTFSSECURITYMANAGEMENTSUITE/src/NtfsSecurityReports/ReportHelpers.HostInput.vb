@@ -7,37 +7,33 @@ Partial Module ReportHelpers
     ' copies in 022's ComputerBrowser\ComputerTreeForm.4/.5.vb hold them; there they sit in a form
     ' class that nothing calls them on.
 
+    ''' <summary>
+    ''' The host-input table of the schedule store (TempScheduleInfo for a scheduled run, Schedule
+    ''' otherwise) and, in strDBName, its database. Only the SQL back ends add the store's resource
+    ''' name to the table name: "[" prefix, resource, "tblReportHostInputSettings]".
+    ''' </summary>
+    Private Function ReportHostInputTable(ByVal blnFromSchedule As Boolean, ByRef strDBName As String) As String
+        Dim strStore As String = If(blnFromSchedule, "TempScheduleInfo", "Schedule")
+        Dim strSingleSQLTableName As String = String.Empty
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+            strDBName = GObj_DataHandler.DbName(strStore)
+        Else
+            strDBName = GObj_DataHandler.SingleSQLDbName(strStore)
+            strSingleSQLTableName = GObj_DataHandler.GetTableResName(strStore)
+        End If
+        Return "[" & ADConnectionManager.GetSQLTablesName & strSingleSQLTableName & "tblReportHostInputSettings]"
+    End Function
+
         ''' <summary>
         ''' Deletes the stored host-input setting for the report (and task), then writes a new one
         ''' only for HostInputOptionFromScanProfile.
         ''' </summary>
         Public Sub SaveReportHostInputOption(ByRef strReportName As String, ByRef strTaskName As String, ByRef blnFromSchedule As Boolean, ByRef ReportHostInputOption As mVariables.ReportHostInputOptionEnum, ByRef strProfileName As String, ByRef ScanProfileType As mVariables.ScanProfileTypeEnum)
             Dim strTableName As String
-            Dim strSQLConnectionName As String
+            Dim strSQLConnectionName As String = String.Empty
             Dim strCriteria As String
-            Dim strResourceTableName As String = String.Empty
 
-            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-                If blnFromSchedule Then
-                    strSQLConnectionName = GObj_DataHandler.DbName("TempScheduleInfo")
-                Else
-                    strSQLConnectionName = GObj_DataHandler.DbName("Schedule")
-                End If
-            Else
-                If blnFromSchedule Then
-                    strResourceTableName = GObj_DataHandler.GetTableResName("TempScheduleInfo")
-                    strSQLConnectionName = GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")
-                Else
-                    strResourceTableName = GObj_DataHandler.GetTableResName("Schedule")
-                    strSQLConnectionName = GObj_DataHandler.SingleSQLDbName("Schedule")
-                End If
-            End If
-
-
-            ' The name joins the SQL table prefix, the resource name and the base name. With
-            ' prefix "P" and resource "R" it is "[PRtblReportHostInputSettings]". For Access the
-            ' resource name is always empty.
-            strTableName = "[" + ADConnectionManager.GetSQLTablesName() + strResourceTableName + "tblReportHostInputSettings]"
+            strTableName = ReportHostInputTable(blnFromSchedule, strSQLConnectionName)
             strCriteria = "[Report Name] = " & mGlob.Quotes(strReportName)
 
             ' If a schedule has an empty task name, no task filter is added, so every row for the
@@ -75,29 +71,10 @@ Partial Module ReportHelpers
         Dim blnFound As Boolean = False
         Dim blnRecOpen As Boolean = False
         Dim strSQLStatement As String
-        Dim strDBName As String
-        Dim strSingleSQLTableName As String = String.Empty
+        Dim strDBName As String = String.Empty
         Dim strReportHostInputTableName As String
-        ' ** Get scheduled table for all database
 
-        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-            If blnFromSchedule = True Then
-                strDBName = GObj_DataHandler.DbName("TempScheduleInfo")
-            Else
-                strDBName = GObj_DataHandler.DbName("Schedule")
-            End If
-        Else
-            If blnFromSchedule = True Then
-                strDBName = GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")
-                strSingleSQLTableName = GObj_DataHandler.GetTableResName("TempScheduleInfo")
-            Else
-                strDBName = GObj_DataHandler.SingleSQLDbName("Schedule")
-                strSingleSQLTableName = GObj_DataHandler.GetTableResName("Schedule")
-            End If
-        End If
-        ' The resource-name part is set only for SQL back ends; for Access it stays String.Empty,
-        ' so only the prefix and the base table name are joined inside the brackets.
-        strReportHostInputTableName = "[" & ADConnectionManager.GetSQLTablesName & strSingleSQLTableName & "tblReportHostInputSettings]"
+        strReportHostInputTableName = ReportHostInputTable(blnFromSchedule, strDBName)
 
         ' ** Firstly, clear previous input (if any) for this report
         strSQLStatement = "Delete from " & strReportHostInputTableName & " WHERE [Report Name] = " & mGlob.Quotes(strReportName)
@@ -208,8 +185,7 @@ L1:
         Dim ReportHostInputRSTObject As Object = Nothing
         Dim blnFound As Boolean = False
         Dim blnRecOpen As Boolean = False
-        Dim strDBName As String
-        Dim strSingleSQLTableName As String = String.Empty
+        Dim strDBName As String = String.Empty
         Dim strReportHostInputTableName As String
         Dim strCriteria As String
         Dim iReportHostInputOption As Short
@@ -219,25 +195,7 @@ L1:
         strProfileName = Nothing
         ProfileType = ScanProfileTypeEnum.spTypeUnknown
 
-        ' ** Get scheduled table for all database
-
-        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-            If blnFromSchedule = True Then
-                strDBName = GObj_DataHandler.DbName("TempScheduleInfo")
-            Else
-                strDBName = GObj_DataHandler.DbName("Schedule")
-            End If
-        Else
-            If blnFromSchedule = True Then
-                strDBName = GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")
-                strSingleSQLTableName = GObj_DataHandler.GetTableResName("TempScheduleInfo")
-            Else
-                strDBName = GObj_DataHandler.SingleSQLDbName("Schedule")
-                strSingleSQLTableName = GObj_DataHandler.GetTableResName("Schedule")
-            End If
-        End If
-
-        strReportHostInputTableName = "[" & ADConnectionManager.GetSQLTablesName & strSingleSQLTableName & "tblReportHostInputSettings]"
+        strReportHostInputTableName = ReportHostInputTable(blnFromSchedule, strDBName)
 
         ' ** Get desired option
         strCriteria = " WHERE [Report Name] = " & mGlob.Quotes(strReportName)
