@@ -66,10 +66,18 @@ Public Class ShellTests
         Dim lstWithoutJob As New List(Of String)
         Dim frmMain As Form = Nothing
         Dim strTask As String = Nothing
+        ' Another program's application framework that an earlier test made (009's) stays hooked to the
+        ' thread's errors and would end the run: it is set aside while this test runs.
+        Dim fldThreadException As Reflection.FieldInfo = GetType(Application).GetField("ThreadException", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic)
+        Dim objOtherHandlers As Object = fldThreadException.GetValue(Nothing)
+        fldThreadException.SetValue(Nothing, Nothing)
         ' As the program's UnhandledException handler: an error a job leaves unhandled is kept and the
         ' program runs on. A Windows API call Mono lacks (user32) counts as the job reached.
         Dim hndError As New Threading.ThreadExceptionEventHandler(Sub(o, ev) If Not TypeOf ev.Exception Is EntryPointNotFoundException Then lstWithoutJob.Add(strTask & ": " & ev.Exception.Message))
         AddHandler Application.ThreadException, hndError
+        ' Exit lets go of the start's data handler, as the program does when it ends; it is put back after.
+        Dim fldDataHandler As Reflection.FieldInfo = mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler")
+        Dim objDataHandler As Object = fldDataHandler.GetValue(Nothing)
         ' The program's start makes My.Forms first (My.Forms.MainForm), before any form type that
         ' Mono cannot load is touched.
         mShell.GetType("My.MyProject").GetProperty("Forms", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
@@ -105,8 +113,37 @@ Public Class ShellTests
             frmMain.Enabled = True
         Next
         RemoveHandler Application.ThreadException, hndError
+        fldThreadException.SetValue(Nothing, objOtherHandlers)
+        fldDataHandler.SetValue(Nothing, objDataHandler)
 
         Assert.Empty(lstWithoutJob)
+    End Sub
+
+    <Fact>
+    Public Sub AnActionPaneReportOpensItsWizardOnThatReport()
+        mShell.GetType("My.MyProject").GetProperty("Forms", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
+        Dim frmMain As Form = CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.MainForm")), Form)
+        frmMain.Show()
+        Dim tvwActions As TreeView = CType(frmMain.Controls.Find("TvwActionStandard", True)(0), TreeView)
+        ' The effective-access vulnerability report, whose wizard asks for the accounts first.
+        tvwActions.SelectedNode = tvwActions.Nodes.Find("Report238", True)(0)
+        Dim blnFromPane As Boolean = False
+        Dim blnAccountsStep As Boolean = False
+        Dim tmrClose As New Timer With {.Interval = 500}
+        AddHandler tmrClose.Tick, Sub()
+                                      For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name = "frmSVWizard" AndAlso f.Visible).ToList()
+                                          blnFromPane = CObj(frmOpen).IsInputFromActionPane
+                                          blnAccountsStep = frmOpen.Controls.Find("frSelectAccounts", True)(0).Visible
+                                          frmOpen.Visible = False
+                                      Next
+                                  End Sub
+        tmrClose.Start()
+        CType(frmMain.GetType().GetProperty("cmnuActionOpen", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(frmMain), ToolStripItem).PerformClick()
+        tmrClose.Stop()
+        frmMain.Dispose()
+
+        Assert.True(blnFromPane)
+        Assert.True(blnAccountsStep)
     End Sub
 
 End Class
