@@ -156,7 +156,7 @@ Partial Public Class Reports
     ''' enumerated (a server name rather than a UNC path). The domain stays as given when the row
     ''' names none.
     ''' </summary>
-    Private Sub Shared_ParseDrivesInformation(ByVal varFolder As Object, ByVal strDbName As String, ByVal strReportID As String, ByRef blnIncludeSubFolders As Boolean, ByRef intFolderLevel As Short, ByRef strDomainName As String, ByRef blnIsShare As Boolean)
+    Public Sub Shared_ParseDrivesInformation(ByVal varFolder As Object, ByVal strDbName As String, ByVal strReportID As String, ByRef blnIncludeSubFolders As Boolean, ByRef intFolderLevel As Short, ByRef strDomainName As String, ByRef blnIsShare As Boolean)
         Dim objConnection As Object = Nothing
         Dim objRecordset As Object = OpenOptionsRow(strDbName, "tblSharedFoldersList", strReportID, CStr(varFolder), objConnection)
         blnIncludeSubFolders = False
@@ -177,7 +177,7 @@ Partial Public Class Reports
     ''' (231-240) keep them in tblVulnerabilitiesFolderLevels, the permission and search reports
     ''' in tblFolderLevelsBR.
     ''' </summary>
-    Private Sub EnumerateFileDirectoryInfoGet(ByVal strDbName As String, ByVal strReportID As String, ByRef blnIncludeUpto As Boolean, ByRef blnIncludeOnlyOn As Boolean, ByRef blnIncludeAfter As Boolean, ByRef blnIncludeLeafNodes As Boolean, ByRef intSubFolderLevel As Short, ByRef strSuffixValue As String, ByVal varFolder As Object)
+    Public Sub EnumerateFileDirectoryInfoGet(ByVal strDbName As String, ByVal strReportID As String, ByRef blnIncludeUpto As Boolean, ByRef blnIncludeOnlyOn As Boolean, ByRef blnIncludeAfter As Boolean, ByRef blnIncludeLeafNodes As Boolean, ByRef intSubFolderLevel As Short, ByRef strSuffixValue As String, ByVal varFolder As Object)
         Dim objConnection As Object = Nothing
         Dim objRecordset As Object = OpenOptionsRow(strDbName, If(Val(Replace(strReportID, "Report", "")) >= 231 And Val(Replace(strReportID, "Report", "")) <= 240, "tblVulnerabilitiesFolderLevels", "tblFolderLevelsBR"), strReportID, CStr(varFolder), objConnection)
         If objRecordset IsNot Nothing Then
@@ -196,7 +196,7 @@ Partial Public Class Reports
     ''' key strFolderPath, from tblStatus (on SQL Server [prefix + strResName + tblStatus]). Both
     ''' are empty when there is none.
     ''' </summary>
-    Private Sub GetBuiltinReportStatus(ByVal strFolderPath As String, ByVal strReportID As String, ByVal strReportDBName As String, ByRef strStatus As String, ByVal strResName As String, Optional ByRef ReportDate As String = "")
+    Public Sub GetBuiltinReportStatus(ByVal strFolderPath As String, ByVal strReportID As String, ByVal strReportDBName As String, ByRef strStatus As String, ByVal strResName As String, Optional ByRef ReportDate As String = "")
         Dim objConnection As Object = Nothing
         Dim objCommand As Object
         Dim objRecordset As Object
@@ -231,7 +231,7 @@ Partial Public Class Reports
     ''' Marks the start of a run: a done status row dated now for each chosen folder (the
     ''' trailing empty slot skipped), as SetReportStatus writes them.
     ''' </summary>
-    Private Sub InsertTimeStampTable(ByVal strReportID As String, ByVal varFolders() As Object, ByVal strDbName As String)
+    Public Sub InsertTimeStampTable(ByVal strReportID As String, ByVal varFolders() As Object, ByVal strDbName As String)
         Dim strNow As String = Now.ToString()
         For Each varFolder As Object In varFolders
             If Not IsNothing(varFolder) AndAlso Trim(CStr(varFolder)) <> "" Then
@@ -246,7 +246,7 @@ Partial Public Class Reports
     ''' module's table lacks leaves the option False; the further flags callers pass have no
     ''' column in this version's table and are not read.
     ''' </summary>
-    Private Sub GetReportSelectionOptions(ByVal strDbName As String, ByVal strReportID As String, ByRef blnHideIdenticalPermissions As Boolean, ByRef blnIncludeFiles As Boolean, ByRef blnIncludeMembership As Boolean, ByRef blnIncludeSID As Boolean, ByRef blnIncludeMember As Boolean, ByVal ParamArray varOtherOptions() As Object)
+    Public Sub GetReportSelectionOptions(ByVal strDbName As String, ByVal strReportID As String, ByRef blnHideIdenticalPermissions As Boolean, ByRef blnIncludeFiles As Boolean, ByRef blnIncludeMembership As Boolean, ByRef blnIncludeSID As Boolean, ByRef blnIncludeMember As Boolean, ByVal ParamArray varOtherOptions() As Object)
         Dim objConnection As Object = Nothing
         Dim objRecordset As Object = OpenOptionsRow(strDbName, "tblFolderPermReportLevelOptions", strReportID, Nothing, objConnection)
         blnHideIdenticalPermissions = False
@@ -264,7 +264,7 @@ Partial Public Class Reports
     ''' Writes the status row of one scanned folder key: status ("D" done, or the text the caller
     ''' shows), the report window's handle and the date (on SQL Server in the run's tblstatus).
     ''' </summary>
-    Private Sub UpdateStatus(ByVal strFolderPath As String, ByVal strReportName As String, ByVal strDbName As String, ByVal strReportStatus As String, ByVal strWindowHandle As String, ByVal strReportDate As String)
+    Public Sub UpdateStatus(ByVal strFolderPath As String, ByVal strReportName As String, ByVal strDbName As String, ByVal strReportStatus As String, ByVal strWindowHandle As String, ByVal strReportDate As String)
         Dim objConnection As Object = Nothing
         Dim objCommand As Object
         Dim strTable As String = "tblstatus"
