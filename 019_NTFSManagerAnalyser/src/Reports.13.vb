@@ -8,6 +8,9 @@ Partial Public Class Reports
     Dim GDataHandler As DataHandler
     Dim ExpImpSharedFolderName As TextBox
     Dim objConnectionManager As ConnectionManager
+    ' The auditor's twin Reports: its report-option readers and status writers serve this module's
+    ' tables of the same names (tblSharedFoldersList, tblFolderLevelsBR, tblStatus, ...).
+    Private ReportOptions As New NTFSAuditorManager.Reports
 
     ''' <summary>
     ''' Collects each non-blank shared folder's permission options and hands the lists to
@@ -43,13 +46,13 @@ Partial Public Class Reports
             If Not IsNothing(varSharedFolders) And (IsArray(varSharedFolders)) Then
                 ' IIf evaluates both database name lookups whatever BackEndDatabase holds. A value
                 ' of 0 picks the local name, any other value the SQL one.
-                GetSharedNetworkFolderProcessTypeProperties(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), strReportID, blnProcessTypeOption1, False, IncludeMembership, IncludeSID)
+                ReportOptions.GetReportSelectionOptions(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), strReportID, blnProcessTypeOption1, False, IncludeMembership, IncludeSID, False)
 
                 ' Entries that are blank after trimming are skipped, so the collected lists can be
                 ' shorter than varSharedFolders.
                 For intLoop = 0 To UBound(varSharedFolders)
                     If Trim(varSharedFolders(intLoop)) <> "" Then
-                        GetFolderPermissions(varSharedFolders(intLoop), IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), strReportID, blnIncludeowner2, intFolderOption, strDomainName)
+                        ReportOptions.Shared_ParseDrivesInformation(varSharedFolders(intLoop), IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), strReportID, blnIncludeowner2, intFolderOption, strDomainName, False)
                         strFolderName = varSharedFolders(intLoop) & "|" & blnIncludeowner2 & "|" & intFolderOption & "|" & blnProcessTypeOption1
                         cnt4 = cnt4 + 1
                         ' ReDim Preserve to cnt4 leaves one spare slot at the end. After two
@@ -87,7 +90,7 @@ Partial Public Class Reports
                     If (strReportID = "Report214") Or (strReportID = "Report224") Or (strReportID = "Report211") Or (strReportID = "Report222") Then
                         ' Folder Permission and Accessed Trustee validation is done here
                         objSharedFolder = New BuiltinReports
-                        objSharedFolder.AppPath = GCommon.GStr_AppPath
+                        objSharedFolder.AppPath = mGlob.GStr_AppPath
                         objSharedFolder.ReportId = strReportID
                         objSharedFolder.ConnectionMGRObject = objConnectionManager
                         objSharedFolder.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
@@ -109,12 +112,14 @@ Partial Public Class Reports
                             objSharedFolder.PermissionReportFolderTexboxORG_PowerExport = PermissionReportFolderTexbox_PowerExport
                             objSharedFolder.IsInteractive = "N"
                         End If
-                        objSharedFolder.ValidateShareFolderPermissions(varSharedFolderName, varSharedFolderStartMonth, varSharedFolderEndMonth, varSharedFolder(0), varSharedFolder(1), blnProcessTypeOption1, varSharedFolderStartYear, ValidationStatus)
+                        ' 004 has no folder validator yet (ValidateShareFilePermissions is its file twin): called
+                        ' late-bound, a missing member ends in ErrorHandler.
+                        CObj(objSharedFolder).ValidateShareFolderPermissions(varSharedFolderName, varSharedFolderStartMonth, varSharedFolderEndMonth, varSharedFolder(0), varSharedFolder(1), blnProcessTypeOption1, varSharedFolderStartYear, ValidationStatus)
                     End If
                 ElseIf ObjectType = ObjectTypeEnum.ObjectTypeFiles Then
                     ' File Permission and Accessed Trustee validation is done here
                     objSharedFolder = New BuiltinReports
-                    objSharedFolder.AppPath = GCommon.GStr_AppPath
+                    objSharedFolder.AppPath = mGlob.GStr_AppPath
                     objSharedFolder.ReportId = strReportID
                     objSharedFolder.ConnectionMGRObject = objConnectionManager
                     objSharedFolder.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
@@ -236,16 +241,16 @@ ErrorHandler:
 
             If Not IsNothing(AuditReportInfoSelection) Then
                 If AuditReportInfoSelection.ShareWrapper.Count > 0 Then
-                    GetSharedNetworkFolderProcessTypeProperties(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), strReportID, blnProcessTypeOption1, blnProcessTypeOption2, False, False)
+                    ReportOptions.GetReportSelectionOptions(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), strReportID, blnProcessTypeOption1, blnProcessTypeOption2, False, False, False)
                     For Each SSFolder As ShareFolderWrapper In AuditReportInfoSelection.ShareWrapper
                         If Trim(SSFolder.ShareName) <> "" Then
-                            GetFolderPermissions(SSFolder.ShareName, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), strReportID, blnIncludeowner, varSharedFolderStartMonth, SSFolder.DomainName)
+                            ReportOptions.Shared_ParseDrivesInformation(SSFolder.ShareName, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), strReportID, blnIncludeowner, varSharedFolderStartMonth, SSFolder.DomainName, False)
                             ' The status key has the form
                             ' share|includeOwner|option|processTypeOption1, for example
                             ' "Data|True|2|False". It must match the key rebuilt in the loop below
                             ' when the status is written.
                             strFolderName = SSFolder.ShareName & "|" & blnIncludeowner & "|" & varSharedFolderStartMonth & "|" & blnProcessTypeOption1
-                            Call GCommon.GetBuiltinReportStatus(strFolderName, strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), strStatus, .GetTableResName("Manager Power Search"))
+                            Call ReportOptions.GetBuiltinReportStatus(strFolderName, strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), strStatus, .GetTableResName("Manager Power Search"))
                             ' Response is set only here and is never reset. A share whose status
                             ' is not "C" therefore keeps the answer given for an earlier share, or
                             ' None if no question was asked, and either way the share is added.
@@ -287,7 +292,7 @@ ErrorHandler:
                 'nothing selected
             Else
                 varSharedFolder = VB6.CopyArray(Tables)
-                IncludeIntoPowerSearchSelectedFolders(strReportID, varSharedFolderName, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")))
+                ReportOptions.InsertTimeStampTable(strReportID, varSharedFolderName, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")))
                 ' The search runs only for reports that are both search and audit reports, but the
                 ' statuses below are written in either case.
                 If IsSearchReport And IsAuditReport Then
@@ -307,7 +312,7 @@ ErrorHandler:
                     ' The permissions are stored both on the audit object and on this class.
                     objSharedFolderAudit.AdvancedPermissions = AuditReportInfoSelection.Permissions
                     AdvancedPermissions = AuditReportInfoSelection.Permissions
-                    objSharedFolderAudit.AppPath = GCommon.GStr_AppPath
+                    objSharedFolderAudit.AppPath = mGlob.GStr_AppPath
                     objSharedFolderAudit.ReportId = strReportID
                     objSharedFolderAudit.ConnectionMGRObject = objConnectionManager
                     objSharedFolderAudit.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
@@ -342,12 +347,12 @@ ErrorHandler:
                             ' The timestamp uses a two-digit day, an abbreviated month name and a
                             ' 12-hour clock with AM/PM. Month names follow the current culture.
                             PreviousExecutionDateParam = PreviousExecutionDate.ToString("dd MMM, yyyy hh:mm:ss tt")
-                            Call SetBuiltinReportStatus(strFolderName, strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), ExpImpSharedFolderName.Text, CurrentWindowHandle, PreviousExecutionDateParam)
+                            Call ReportOptions.UpdateStatus(strFolderName, strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), ExpImpSharedFolderName.Text, CurrentWindowHandle, PreviousExecutionDateParam)
                             Exit For
                         Else
                             CurrentDate = Date.Now
                             CurrentDateParam = CurrentDate.ToString("dd MMM, yyyy hh:mm:ss tt")
-                            Call SetBuiltinReportStatus(strFolderName, strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, CurrentDateParam)
+                            Call ReportOptions.UpdateStatus(strFolderName, strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, CurrentDateParam)
                         End If
 
                     End If

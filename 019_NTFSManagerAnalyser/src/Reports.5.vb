@@ -93,7 +93,7 @@ Label2:
             If (StrComp(strReportID, "Report16") = 0 Or StrComp(strReportID, "Report17") = 0) Then
                 varServersff = String.Empty
                 varServersff = VB6.Format(Today, " dd mmm yyyy") & " " & TimeOfDay
-                CollectLocalGroupMembersSource(strReportID, WndHandle, varServersff, varDomains, varServers, varDomainsUserName, VarDomainPassword, varServerUserName, VarServerPassword)
+                CollectData(strReportID, WndHandle, varServersff, varDomains, varServers, varDomainsUserName, VarDomainPassword, varServerUserName, VarServerPassword)
                 Exit Sub
             Else
                 If Not IsNothing(varServers) And IsArray(varServers) Then

@@ -106,13 +106,13 @@ Partial Public Class Reports
             If Not IsNothing(sectionarray) And IsArray(sectionarray) Then
                 ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called
                 ' whatever the back end is.
-                ruImNZ(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), ReportId, ReCollectPermissions, False, IncludeMembership, IncludeSID)
+                ReportOptions.GetReportSelectionOptions(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), ReportId, ReCollectPermissions, False, IncludeMembership, IncludeSID, False)
 
                 For i = 0 To UBound(sectionarray)
                     If Trim(CStr(sectionarray(i))) <> "" Then
-                        fb(sectionarray(i), IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), ReportId, Recollect, Membership, CallerClsFlag)
+                        ReportOptions.Shared_ParseDrivesInformation(sectionarray(i), IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), ReportId, Recollect, Membership, CallerClsFlag, False)
 
-                        GetBuiltinReportStatus(sectionarray(i) & "|" & Recollect & "|" & Membership & "|" & ReCollectPermissions, ReportId, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), status, m_objDataHandler.Gstr_TableTimeStamp)
+                        ReportOptions.GetBuiltinReportStatus(sectionarray(i) & "|" & Recollect & "|" & Membership & "|" & ReCollectPermissions, ReportId, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), status, m_objDataHandler.Gstr_TableTimeStamp)
 
 
                         ' result is only set when the status is "C". Without a prompt it keeps
@@ -195,7 +195,7 @@ Partial Public Class Reports
                 End If
 
 
-                UTutA(ReportId, ShareName, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")))
+                ReportOptions.InsertTimeStampTable(ReportId, ShareName, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")))
 
                 If objtype = ObjectTypeEnum.ObjectTypeFolders Then
                     ' These four report IDs go to BuiltinReports and all other IDs go to the COM
@@ -205,7 +205,7 @@ Partial Public Class Reports
                     ElseIf (ReportId = "Report214" Or ReportId = "Report224" Or ReportId = "Report211" Or ReportId = "Report222") Then
                         BuiltinReport = New NTFSAuditorDataCom.BuiltinReports
 
-                        BuiltinReport.AppPath = b.j.GStr_AppPath
+                        BuiltinReport.AppPath = mGlob.GStr_AppPath
                         BuiltinReport.ReportId = ReportId
                         BuiltinReport.ConnectionMGRObject = p10BaZ
                         BuiltinReport.ErrorLogFileName = .GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
@@ -229,7 +229,7 @@ Partial Public Class Reports
                         If ReportId = "Report214" Or ReportId = "Report224" Then
                             BuiltinReport.GetShareFolderPermissions(ShareName, Share, accessmask, tablename(0), tablename(1), ReCollectPermissions, Permissions)
                         ElseIf ReportId = "Report211" Or ReportId = "Report222" Then
-                            BuiltinReport.GetSharesPermissionsForFolders(ShareName, Share, accessmask, tablename(0), tablename(1), ReCollectPermissions, Permissions)
+                            BuiltinReport.GetSharesPermissionsForFolders(ShareName, Share, accessmask, tablename(0), tablename(1), ReCollectPermissions, Permissions, Nothing)
                         End If
 
                     End If
@@ -242,7 +242,7 @@ Partial Public Class Reports
 
                         BuiltinReport = New NTFSAuditorDataCom.BuiltinReports
 
-                        BuiltinReport.AppPath = b.j.GStr_AppPath
+                        BuiltinReport.AppPath = mGlob.GStr_AppPath
                         BuiltinReport.ReportId = ReportId
                         BuiltinReport.ConnectionMGRObject = p10BaZ
                         BuiltinReport.ErrorLogFileName = .GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
@@ -301,7 +301,7 @@ Partial Public Class Reports
                             ' The key joins the four values with pipes, for example
                             ' "Share1|True|1|False", and matches the key built for
                             ' GetBuiltinReportStatus.
-                            fc(ShareName(i) & "|" & Share(i) & "|" & accessmask(i) & "|" & ReCollectPermissions,
+                            ReportOptions.UpdateStatus(ShareName(i) & "|" & Share(i) & "|" & accessmask(i) & "|" & ReCollectPermissions,
                                                           ReportId,
                                                           IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")),
                                                           ek.Text,
@@ -310,7 +310,7 @@ Partial Public Class Reports
                         Else
                             CollectionEndDate = Date.Now()
                             CollectionEndDateString = CollectionEndDate.ToString("dd MMM, yyyy hh:mm:ss tt")
-                            fc(ShareName(i) & "|" & Share(i) & "|" & accessmask(i) & "|" & ReCollectPermissions,
+                            ReportOptions.UpdateStatus(ShareName(i) & "|" & Share(i) & "|" & accessmask(i) & "|" & ReCollectPermissions,
                                                           ReportId,
                                                           IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")),
                                                           "D",

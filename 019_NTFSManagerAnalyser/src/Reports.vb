@@ -827,6 +827,8 @@ FillbyDescErr:
             m_InheritanceMode = Value
         End Set
     End Property
+    ''' <summary>The permission text that a search shown as explicit only (InheritanceMode 2) leaves out of [Permissions] (SelectClause).</summary>
+    Public Property ADCriteria() As String
     Dim m_ExactPermissions As Boolean
     Public Property ExactPermissions() As Boolean
         Get
