@@ -94,28 +94,14 @@ Partial Public Class PermissionManager
     ''' "\\srv\share\dir" gives "srv"; a path that is not UNC gives an empty string.
     ''' </summary>
     Public Function GetServerNameFromUNCPath(ByVal ShareFolderUNCPath As String) As String
-        Dim strServerName As String = String.Empty
-        Try
-            If ShareFolderUNCPath.StartsWith("\\") Then
-                strServerName = Split(ShareFolderUNCPath.Remove(0, 2), "\")(0)
-            End If
-        Catch ex As Exception
-            mGlob.WriteToLog(Err.Number, Err.Description, ModuleName, "GetServerNameFromUNCPath")
-        End Try
-        Return strServerName
+        Return _builtinReports.GetServerNameFromUNCPath(ShareFolderUNCPath)
     End Function
 
     ''' <summary>
     ''' "DOMAIN\user" gives "DOMAIN"; a name without a backslash is returned whole.
     ''' </summary>
     Public Function GetServerNameFromAccount(ByVal Accountname As String) As String
-        Dim ServerName As String = String.Empty
-        Try
-            ServerName = Split(Accountname, "\")(0)
-        Catch ex As Exception
-            mGlob.WriteToLog(Err.Number, Err.Description, ModuleName, "GetServerNameFromAccount")
-        End Try
-        Return ServerName
+        Return Split(Accountname, "\")(0)
     End Function
 
     ''' <summary>
@@ -258,36 +244,47 @@ Partial Public Class PermissionManager
 
 #Region "Grant and reset"
     ''' <summary>
-    ''' File counterpart of ApplynewPermissiontoDirectory: one rule per selected account with the
-    ''' selected rights and type; files take no inheritance flags.
+    ''' Gives each selected account a rule with the selected rights and type on the ACL of path,
+    ''' dropping the account's explicit rules first when purge is set. An account that does not
+    ''' resolve is an error of the job (failText names it as {0} and the path as {1}).
     ''' </summary>
-    Private Sub ApplynewFilepermissionfromParentnew(ByVal filePath As String, ByVal CheckTrust As Boolean)
+    Private Sub AddSelectedAccountRules(ByVal acl As FileSystemSecurity, ByVal path As String, ByVal purge As Boolean, ByVal CheckTrust As Boolean, ByVal inheritance As InheritanceFlags, ByVal propagation As PropagationFlags, ByVal failText As String, ByVal caller As String)
+        For Each accountName As String In SelectedAccounts
+            SID_value = GetSidValue(accountName.Trim, path)
+            If SID_value <> String.Empty Then
+                If CheckTrust AndAlso Not CheckUserandShareDomainName(path, accountName.Trim) AndAlso Not CheckTrustedDomain(path, accountName.Trim) Then
+                    ErrorDescription.Add("The domains for the share path """ & path & """ and the user name """ & accountName.Trim & """ are different. The account will be displayed as SID only if the appropriate trust relationship does not exist between the domains. ")
+                End If
+                If purge Then acl.PurgeAccessRules(New SecurityIdentifier(SID_value))
+                acl.AddAccessRule(New FileSystemAccessRule(New SecurityIdentifier(SID_value), CollectSelectedPermission(), inheritance, propagation, GetselectedAccessControlType()))
+            Else
+                IsErrorFreeStatus = False
+                ErrorDescription.Add(String.Format(failText, accountName, path))
+                WriteToLog(Err.Number, String.Format(failText, accountName, path), ModuleName, caller)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' File counterpart of ApplynewPermissiontoDirectory: one rule per selected account with the
+    ''' selected rights and type; files take no inheritance flags. With purge (a replace) the
+    ''' account's explicit rules go first.
+    ''' </summary>
+    Private Sub ApplynewFilepermissionfromParentnew(ByVal filePath As String, ByVal CheckTrust As Boolean, Optional ByVal purge As Boolean = False)
+        Dim caller As String = IIf(purge, "ReplaceAllImmediateChildrenOfFile", "ApplynewFilepermissionfromParentnew")
         Try
             Dim fi As New FileInfo(filePath)
             Dim fileAcl As FileSecurity = File.GetAccessControl(filePath, AccessControlSections.Access)
             Dim isInheriting As Boolean = Not fileAcl.AreAccessRulesProtected
             controlType = GetselectedAccessControlType()
             fileSystemRight = CollectSelectedPermission()
-            For Each accountName As String In SelectedAccounts
-                accountNameString = accountName.Trim
-                SID_value = GetSidValue(accountNameString, filePath)
-                If SID_value <> String.Empty Then
-                    If CheckTrust AndAlso Not CheckUserandShareDomainName(filePath, accountNameString) AndAlso Not CheckTrustedDomain(filePath, accountNameString) Then
-                        ErrorDescription.Add("The domains for the share path """ & filePath & """ and the user name """ & accountNameString & """ are different. The account will be displayed as SID only if the appropriate trust relationship does not exist between the domains. ")
-                    End If
-                    fileAcl.AddAccessRule(New FileSystemAccessRule(New SecurityIdentifier(SID_value), fileSystemRight, InheritanceFlags.None, PropagationFlags.None, controlType))
-                Else
-                    IsErrorFreeStatus = False
-                    ErrorDescription.Add("Unable to add the account " & accountNameString & " to the file " & filePath & " permission list")
-                    WriteToLog(Err.Number, "Unable to add the account " & accountNameString & " to the file " & filePath & " permission list", ModuleName, "ApplynewFilepermissionfromParentnew")
-                End If
-            Next
+            AddSelectedAccountRules(fileAcl, filePath, purge, CheckTrust, InheritanceFlags.None, PropagationFlags.None, IIf(purge, "Unable to replace '{0}' in the permission list of '{1}' File.", "Unable to add the account {0} to the file {1} permission list"), caller)
             setFilecontroller(fileAcl, fi)
             CheckandAllowInheritance(filePath, isInheriting)
         Catch ex As Exception
             IsErrorFreeStatus = False
             If Not ErrorDescription.Contains(Err.Description) Then ErrorDescription.Add(Err.Description)
-            WriteToLog(Err.Number, Err.Description, ModuleName, "ApplynewFilepermissionfromParentnew")
+            WriteToLog(Err.Number, Err.Description, ModuleName, caller)
         End Try
     End Sub
 
@@ -299,19 +296,7 @@ Partial Public Class PermissionManager
             Dim di As New DirectoryInfo(dirPath)
             Dim dirAcl As DirectorySecurity = Directory.GetAccessControl(dirPath, AccessControlSections.Access)
             Dim isInheriting As Boolean = Not dirAcl.AreAccessRulesProtected
-            Dim newRule As FileSystemAccessRule
-            For Each accountName As String In SelectedAccounts
-                SID_value = GetSidValue(accountName.Trim, dirPath)
-                If SID_value <> String.Empty Then
-                    newRule = New FileSystemAccessRule(New SecurityIdentifier(SID_value), CollectSelectedPermission(), GetselectedInheritenceflag(), GetselectedPropagationflag(), GetselectedAccessControlType())
-                    dirAcl.PurgeAccessRules(New SecurityIdentifier(SID_value))
-                    dirAcl.AddAccessRule(newRule)
-                Else
-                    IsErrorFreeStatus = False
-                    ErrorDescription.Add("Unable to replace '" & accountName & "' in the permission list of '" & dirPath & "' directory.")
-                    WriteToLog(Err.Number, "Unable to replace '" & accountName & "' in the permission list of '" & dirPath & "' directory.", ModuleName, "Replaceexistingaccountpermissions")
-                End If
-            Next
+            AddSelectedAccountRules(dirAcl, dirPath, True, False, GetselectedInheritenceflag(), GetselectedPropagationflag(), "Unable to replace '{0}' in the permission list of '{1}' directory.", "Replaceexistingaccountpermissions")
             setDirectoryController(dirAcl, di)
             CheckandAllowInheritance(dirPath, isInheriting)
         Catch ex As Exception
@@ -322,28 +307,7 @@ Partial Public Class PermissionManager
     End Sub
 
     Private Sub ReplaceAllImmediateChildrenOfFile(ByVal filePath As String)
-        Try
-            Dim fi As New FileInfo(filePath)
-            Dim fileAcl As FileSecurity = File.GetAccessControl(filePath, AccessControlSections.Access)
-            Dim isInheriting As Boolean = Not fileAcl.AreAccessRulesProtected
-            For Each accountName As String In SelectedAccounts
-                SID_value = GetSidValue(accountName.Trim, filePath)
-                If SID_value <> String.Empty Then
-                    fileAcl.PurgeAccessRules(New SecurityIdentifier(SID_value))
-                    fileAcl.AddAccessRule(New FileSystemAccessRule(New SecurityIdentifier(SID_value), CollectSelectedPermission(), GetselectedAccessControlType()))
-                Else
-                    IsErrorFreeStatus = False
-                    ErrorDescription.Add("Unable to replace '" & accountName & "' in the permission list of '" & filePath & "' File.")
-                    WriteToLog(Err.Number, "Unable to replace '" & accountName & "' in the permission list of '" & filePath & "' File.", ModuleName, "ReplaceAllImmediateChildrenOfFile")
-                End If
-            Next
-            setFilecontroller(fileAcl, fi)
-            CheckandAllowInheritance(filePath, isInheriting)
-        Catch ex As Exception
-            IsErrorFreeStatus = False
-            If Not ErrorDescription.Contains(Err.Description) Then ErrorDescription.Add(Err.Description)
-            WriteToLog(Err.Number, Err.Description, ModuleName, "ReplaceAllImmediateChildrenOfFile")
-        End Try
+        ApplynewFilepermissionfromParentnew(filePath, False, True)
     End Sub
 
     ''' <summary>
