@@ -3,18 +3,11 @@ Imports NTFSSecurityManagementSuiteCommon
 Partial Public Class DataHandler
 
     ''' <summary>
-    ''' Creates an empty local database file. False when it cannot be created, an existing file
-    ''' included.
+    ''' Creates an empty local database file (the change auditor's CreateMDB). False when it cannot
+    ''' be created, an existing file included.
     ''' </summary>
     Private Function CreateMDB(ByVal AStr_Path As String) As Boolean
-        On Error GoTo L0
-        CreateMDB = True
-        Dim AObj_DAT As Object = CreateObject("ADOX.Catalog")
-        AObj_DAT.Create("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & AStr_Path)
-        AObj_DAT = Nothing
-        Exit Function
-L0:
-        CreateMDB = False
+        Return New NTFSChangeAuditorAnalyser.DataHandler().CreateMDB(AStr_Path)
     End Function
 
     ''' <summary>
