@@ -112,6 +112,75 @@ Public Class ManagerTests
         Assert.False(objInfo.IsErrorFreeStatus)
     End Sub
 
+    <Fact>
+    Public Sub CopyPermissions_HandsTheSourceFolderToTheManager()
+        Dim objInfo As PermissionManagerinfo = Selection()
+        objInfo.SourceFolderName = Path.Combine(mShare, "Sub")
+        objInfo.Count = New List(Of String) From {"Everyone"}
+        objInfo.AddwithExistAccPermissions = True
+        Dim objManager As PermissionManager = Collect("CopyRules", objInfo)
+
+        Assert.Equal(objInfo.SourceFolderName, objManager.SourceFolder)
+        Assert.Equal(objInfo.Count, objManager.CheckedCount)
+        Assert.Contains("Operation is not supported on this platform.", objInfo.ErrorDescription)
+    End Sub
+
+    <Fact>
+    Public Sub Modify_BasicAllowRightsOfOneAccountStopAtTheFoldersAcl()
+        Dim objInfo As PermissionManagerinfo = Selection()
+        objInfo.SharedFolder = mShare
+        objInfo.SelectedAccountname = "Everyone"
+        objInfo.SelectedAccountsid = New System.Security.Principal.SecurityIdentifier("S-1-1-0")
+        objInfo.Basicpermission = True
+        objInfo.Allowpermissions = System.Security.AccessControl.FileSystemRights.Modify
+        Collect("Updatepermissions", objInfo)
+
+        Assert.False(objInfo.IsErrorFreeStatus)
+        Assert.Contains("UpdateBasicAllowpermissionforDir", File.ReadAllText(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)))
+    End Sub
+
+    <Fact>
+    Public Sub GrantReport_ClearsTheLastReportRowsBeforeReadingTheFolders()
+        Dim objData As New DataHandler()
+        objData.GStr_Path = mDataFolder & Path.DirectorySeparatorChar
+        objData.CheckDb("Permission Manager")
+        Dim strFile As String = objData.DbName("Permission Manager")
+        Dim cn As Object = Nothing
+        Assert.True(mGlob.OpenConnection(cn, strFile))
+        cn.Execute("Insert into [tblManagerReports] ([Folder/File Path], [User/Group Name]) values ('\\127.0.0.1\Old', 'Everyone')")
+        mGlob.CloseConnection(cn)
+        Dim objInfo As PermissionManagerinfo = Selection()
+        objInfo.IncludeDescendants = True
+        Collect("GrantReport", objInfo)
+
+        Assert.False(mGlob.HasData("Select * from [tblManagerReports]", strFile))
+        Assert.Contains("Operation is not supported on this platform.", objInfo.ErrorDescription)
+    End Sub
+
+    <Fact>
+    Public Sub PowerSearch_ReadsTheFoldersOptionsAndMarksItsRun()
+        Dim objData As New DataHandler()
+        objData.GStr_Path = mDataFolder & Path.DirectorySeparatorChar
+        objData.CheckDb("Manager Power Search")
+        objData.GStr_Resource = "Manager Power Search"
+        objData.GStr_Tab = "Reports-Report255"
+        objData.GGrid = New DataGridView
+        Dim strFile As String = objData.DbName(".")
+        Dim cn As Object = Nothing
+        Assert.True(mGlob.OpenConnection(cn, strFile))
+        cn.Execute("Insert into [tblSharedFoldersList] ([ReportID], [Folder Path], [Folder Level], [Include subFolders], [DomainName]) values ('Nightly', '" & mShare & "', 2, True, 'WORKGROUP')")
+        mGlob.CloseConnection(cn)
+        Dim objReports As New Reports()
+        objReports.GObj_DataHandler = objData
+        objReports.ReportName = "Nightly"
+        objReports.IsSearchReport = True
+        objReports.Collect("Report255", 1, True, , , , New Object() {mShare}, , , True)
+
+        ' The run's start row, then the folder's finished row keyed by its options (sub-folders, level).
+        Assert.True(mGlob.HasData("Select * from [tblStatus] where [Src] = '" & mShare & "' and [ReportName] = 'Nightly'", strFile))
+        Assert.True(mGlob.HasData("Select * from [tblStatus] where [Folder Path] = '" & mShare & "|True|2|False' and [ReportStatus] = 'D'", strFile))
+    End Sub
+
     ' The job file 008 writes for the evaluator, as 015's DataHandler creates it.
     Private Sub WriteShareJob(ByVal strAction As String)
         Dim strFile As String = mGlob.CurrentPath("SharePermissionManager.dat", True)
