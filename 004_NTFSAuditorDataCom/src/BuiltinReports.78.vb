@@ -266,11 +266,11 @@ Partial Public Class BuiltinReports
 
             If strFullName = "" Then
                 strFullName = strDomainName
-                If IsLocalGroup(objgroupname, strFullName) Then
+                If IsLocalGroup(String.Empty, strFullName, objgroupname) Then
                     objgroupname = RemoveFirstOccurence(objgroupname, strFullName, "")
                 End If
             Else
-                If IslocalMachineuser(objgroupname, strFullName) Then
+                If IslocalMachineuser(strFullName, String.Empty, objgroupname) Then
                     objgroupname = RemoveFirstOccurence(objgroupname, strFullName, "")
                 End If
             End If
@@ -361,7 +361,7 @@ Partial Public Class BuiltinReports
                 If strFullName = "" Then
 
                     strFullName = strDomainName
-                    If IsLocalGroup(objusername, strFullName) Then
+                    If IsLocalGroup(String.Empty, strFullName, objusername) Then
 
                         objusername = RemoveFirstOccurence(objusername, strFullName, "")
                     End If
@@ -370,7 +370,7 @@ Partial Public Class BuiltinReports
                     objusername = Trim(objusername.Replace("\", ""))
                     objusername = Trim(objusername.Replace("/", ""))
                 Else
-                    If IslocalMachineuser(objusername, strFullName) Then
+                    If IslocalMachineuser(strFullName, String.Empty, objusername) Then
                         objusername = RemoveFirstOccurence(objusername, strFullName, "")
                     End If
 
@@ -441,8 +441,8 @@ Partial Public Class BuiltinReports
             strDomainName = objDCDetails.DomainName
             strDCName = objDCDetails.DCName
 
-            GetPath(strUserPath, strServerName, strUserName4IF)
-            GetPath(GroupPath, strServerName, strGroupName4IF)
+            CheckForresultPath(strUserPath, strServerName, strUserName4IF)
+            CheckForresultPath(GroupPath, strServerName, strGroupName4IF)
 
             ' The group name is appended before any check runs, whether or not membership is
             ' found, so callers must reset or trim strtraversedpath between checks.
@@ -533,7 +533,7 @@ Partial Public Class BuiltinReports
                 ' prefix.
                 GroupPath = GroupPath.Replace("BUILTIN/", "")
 
-                If IsLocalGroup(GroupPath, strServerName) = False Then
+                If IsLocalGroup(domainName, strServerName, GroupPath) = False Then
 
                     deLocalGroup = New System.DirectoryServices.DirectoryEntry(tmppath & strServerName & "/" & GroupPath)
                     GetMembershipForLocalGroups = False
@@ -665,7 +665,7 @@ Partial Public Class BuiltinReports
         On Error Resume Next
         If fsTfN = False Then
 
-            If IsLocalGroup(strGroupLocalGroups, strServerName) = False Then
+            If IsLocalGroup(strDomainName, strServerName, strGroupLocalGroups) = False Then
                 deLocalGroup = New System.DirectoryServices.DirectoryEntry(tmppath & strServerName & "/" & strGroupLocalGroups)
             Else
                 deLocalGroup = New System.DirectoryServices.DirectoryEntry(tmppath & strGroupLocalGroups)
