@@ -16,7 +16,6 @@ Imports DocumentFormat.OpenXml.Spreadsheet
 Imports DocumentFormat.OpenXml
 Imports System.Threading.Tasks
 Imports System.Threading.Tasks.Dataflow
-Imports HfayH
 
 Partial Public Class BuiltinReports
 
@@ -32,7 +31,7 @@ Partial Public Class BuiltinReports
         Dim strDomainlist2 As List(Of String)
         Try
 
-            If ADConnectionManager.BackEndDatabase = ManageDatabase.Backend.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 strOldWhereCondition = CurrentPath("PowerSearch.dat")
 
@@ -64,7 +63,7 @@ Partial Public Class BuiltinReports
 
                 CloseConnection(cmdAccountsList)
 
-            ElseIf ADConnectionManager.BackEndDatabase = ManageDatabase.Backend.MsSQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 strOldWhereCondition = ADConnectionManager.GetSQLDBName
 
@@ -145,7 +144,7 @@ Partial Public Class BuiltinReports
             Next
 
             If strMultipleFilePermissions.Count > 0 Or strComputerPermissions.Count > 0 Then
-                If ADConnectionManager.BackEndDatabase = ManageDatabase.Backend.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     bIsSecurityFound = OpenConnection(cmdIdentifiedPermissions, CurrentPath("PowerSearch.dat"))
 
@@ -191,7 +190,7 @@ Partial Public Class BuiltinReports
 
                     CloseConnection(cmdIdentifiedPermissions)
 
-                ElseIf ADConnectionManager.BackEndDatabase = ManageDatabase.Backend.MsSQLServer Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                     Dim tblBulkFolderDetailsQuery As New List(Of String)
 
