@@ -255,32 +255,10 @@ Partial Public Class BuiltinReports
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 If blnFullPath AndAlso strLocationPath.Length > 240 Then arrValues(3) = CreateTrimmedPath(strLocationPath)
                 strMarks = String.Join(",", Enumerable.Repeat("?", arrValues.Length))
-                Dim Conn As OleDbConnection = Nothing
-                Try
-                    If HfayH.HYMIw.OpenOLEDBConnection(Conn, CurrentPath(DatabaseName)) Then
-                        Using MDBcmd As New OleDbCommand("INSERT INTO " & strTableName & " VALUES (" & strMarks & ")", Conn)
-                            AddTextParameters(MDBcmd, arrValues)
-                            MDBcmd.ExecuteNonQuery()
-                            blnStored = True
-                        End Using
-                    End If
-                Finally
-                    HfayH.HYMIw.CloseOLEDBConnection(Conn)
-                End Try
+                blnStored = ExecuteSQL(CurrentPath(DatabaseName), "INSERT INTO " & strTableName & " VALUES (" & strMarks & ")", "InsertReportRow", arrValues)
             Else
                 strMarks = String.Join(",", Enumerable.Range(0, arrValues.Length).Select(Function(i) "@p" & i))
-                Dim sqlConn As SqlClient.SqlConnection = Nothing
-                Try
-                    If HfayH.HYMIw.OpenSQLConnection(sqlConn, ADConnectionManager.GetSQLDBName()) Then
-                        Using sqlCmd As New SqlClient.SqlCommand("INSERT INTO [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & " VALUES (" & strMarks & ")", sqlConn)
-                            AddTextParameters(sqlCmd, arrValues)
-                            sqlCmd.ExecuteNonQuery()
-                            blnStored = True
-                        End Using
-                    End If
-                Finally
-                    HfayH.HYMIw.CloseSQLConnection(sqlConn, True)
-                End Try
+                blnStored = ExecuteSQLNonQueryForNTFSDataCom(ADConnectionManager.GetSQLDBName(), "INSERT INTO [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & " VALUES (" & strMarks & ")", "InsertReportRow", arrValues)
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "InsertReportRow")
@@ -371,44 +349,23 @@ Partial Public Class BuiltinReports
 
     ''' <summary>StoreFolderSecurity's SQL Server write on a connection of its own.</summary>
     Private Function ServerBasedCircumstances(ByVal tableName As String, ByVal HostName As String, ByVal shareFoldername As String, ByVal Foldername As String, ByVal FolderPath As String, ByVal UserGroupName As String, ByVal strEffectivepermissions As String, ByVal AccountType As String, ByVal strTypeAssignedFrom As String, ByVal FilteredUsers As String, ByVal Members As String, ByVal MemberType As String, ByVal NoOfSubGroupMembers As String, ByVal strNoOfdirectMembers As String, ByVal bFullPath As Boolean) As Boolean
-        Dim ConnSql As SqlClient.SqlConnection = Nothing
-        Try
-            If HfayH.HYMIw.OpenSQLConnection(ConnSql, ADConnectionManager.GetSQLDBName()) Then
-                Return ServerBasedCircumstances(ConnSql, tableName, HostName, shareFoldername, Foldername, FolderPath, UserGroupName, strEffectivepermissions, AccountType, strTypeAssignedFrom, FilteredUsers, Members, MemberType, NoOfSubGroupMembers, strNoOfdirectMembers, bFullPath)
-            End If
-        Finally
-            HfayH.HYMIw.CloseSQLConnection(ConnSql, True)
-        End Try
-        Return False
+        Return WriteOnSQLConnection(ADConnectionManager.GetSQLDBName(), "StoreFolderSecuritySQL", Function(ConnSql) ServerBasedCircumstances(ConnSql, tableName, HostName, shareFoldername, Foldername, FolderPath, UserGroupName, strEffectivepermissions, AccountType, strTypeAssignedFrom, FilteredUsers, Members, MemberType, NoOfSubGroupMembers, strNoOfdirectMembers, bFullPath))
     End Function
 
     ''' <summary>StoreFolderProperties' SQL Server write: one folder row of the main table.</summary>
     Private Function ServerBasedCircums(ByVal tableName As String, ByVal HostName As String, ByVal shareFoldername As String, ByVal Foldername As String, ByVal FolderPath As String, ByVal strTypeAssignedFrom As String, ByVal strExtraInfo1 As String, ByVal strExtraInfo2 As String, ByVal bFullPath As Boolean) As Boolean
-        Dim ConnSql As SqlClient.SqlConnection = Nothing
         Dim strSharePath As String = String.Empty
-        Try
-            GetLocationPath(FolderPath, strSharePath, bFullPath)
-            If HfayH.HYMIw.OpenSQLConnection(ConnSql, ADConnectionManager.GetSQLDBName()) Then
-                Using objCmd As New SqlClient.SqlCommand("Insert into [" + ADConnectionManager.GetSQLDBName() + "].dbo." + tableName + "([Host Name],[Share Name],[Sub-Folders],[Folder Path],[Owner],[Share Path],[Full Path]) values (@p0,@p1,@p2,@p3,@p4,@p5,@p6)", ConnSql)
-                    AddTextParameters(objCmd, HostName, shareFoldername, Foldername, strSharePath, strTypeAssignedFrom, strExtraInfo1, FolderPath)
-                    objCmd.ExecuteNonQuery()
-                    Return True
-                End Using
-            End If
-        Catch ex As Exception
-            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "StoreFolderPropertiesSQL")
-        Finally
-            HfayH.HYMIw.CloseSQLConnection(ConnSql, True)
-        End Try
-        Return False
+        GetLocationPath(FolderPath, strSharePath, bFullPath)
+        Return ExecuteSQLNonQueryForNTFSDataCom(ADConnectionManager.GetSQLDBName(), "Insert into [" + ADConnectionManager.GetSQLDBName() + "].dbo." + tableName + "([Host Name],[Share Name],[Sub-Folders],[Folder Path],[Owner],[Share Path],[Full Path]) values (@p0,@p1,@p2,@p3,@p4,@p5,@p6)", "StoreFolderPropertiesSQL", HostName, shareFoldername, Foldername, strSharePath, strTypeAssignedFrom, strExtraInfo1, FolderPath)
     End Function
 
-    ''' <summary>Runs one statement the report writers built against the Access report database strDatabase.</summary>
-    Private Function ExecuteSQL(ByVal strDatabase As String, ByVal strSQL As String, ByVal strFunctionName As String) As Boolean
+    ''' <summary>Runs one statement the report writers built against the Access report database strDatabase, with arrValues as its parameters.</summary>
+    Private Function ExecuteSQL(ByVal strDatabase As String, ByVal strSQL As String, ByVal strFunctionName As String, ByVal ParamArray arrValues() As String) As Boolean
         Dim Conn As OleDbConnection = Nothing
         Try
             If HfayH.HYMIw.OpenOLEDBConnection(Conn, strDatabase) Then
                 Using MDBcmd As New OleDbCommand(strSQL, Conn)
+                    AddTextParameters(MDBcmd, arrValues)
                     MDBcmd.ExecuteNonQuery()
                     Return True
                 End Using
@@ -423,23 +380,9 @@ Partial Public Class BuiltinReports
 
     ''' <summary>StoreBasicFolderSecurity's SQL Server write: the same sixteen values, in the same order.</summary>
     Private Function StoreBasicFolderSecurityInSQL(ByVal strDatabase As String, ByVal FS_FileOrFolderPath As String, ByVal FS_FileOrFolderName As String, ByVal FSUserorGroupName As String, ByVal FS_SharePath As String, ByVal FSFolderNameType As String, ByVal FSOwnerType As String, ByVal FSPermissionType As String, ByVal FSPropagationType As String, ByVal FSPermissions As String, ByVal FSInheritedFrom As String, ByVal FSEffectivePermission As String, ByVal AccountLogonName As String, ByVal AccLogonName As String, ByVal FS_FileOrFolderParentPath As String, ByVal AccessibilityState As String, ByVal showFullPath As Boolean) As Boolean
-        Dim ConnSql As SqlClient.SqlConnection = Nothing
         Dim strConvertedPath As String = String.Empty
-        Try
-            GetLocationPath(FS_SharePath, strConvertedPath, showFullPath)
-            If HfayH.HYMIw.OpenSQLConnection(ConnSql, ADConnectionManager.GetSQLDBName()) Then
-                Using objCmd As New SqlClient.SqlCommand("Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strDatabase & " values (@p0,@p1,@p2,@p3,@p4,@p5,@p6,@p7,@p8,@p9,@p10,@p11,@p12,@p13,@p14,@p15)", ConnSql)
-                    AddTextParameters(objCmd, FS_FileOrFolderPath, FS_FileOrFolderName, FSUserorGroupName, strConvertedPath, FSFolderNameType, FSOwnerType, FSPermissionType, FSPropagationType, FSInheritedFrom, FSEffectivePermission, FSPermissions, AccountLogonName, AccLogonName, FS_FileOrFolderParentPath, AccessibilityState, FS_SharePath)
-                    objCmd.ExecuteNonQuery()
-                    Return True
-                End Using
-            End If
-        Catch ex As Exception
-            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "StoreBasicFolderSecurityInSQL")
-        Finally
-            HfayH.HYMIw.CloseSQLConnection(ConnSql, True)
-        End Try
-        Return False
+        GetLocationPath(FS_SharePath, strConvertedPath, showFullPath)
+        Return ExecuteSQLNonQueryForNTFSDataCom(ADConnectionManager.GetSQLDBName(), "Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strDatabase & " values (@p0,@p1,@p2,@p3,@p4,@p5,@p6,@p7,@p8,@p9,@p10,@p11,@p12,@p13,@p14,@p15)", "StoreBasicFolderSecurityInSQL", FS_FileOrFolderPath, FS_FileOrFolderName, FSUserorGroupName, strConvertedPath, FSFolderNameType, FSOwnerType, FSPermissionType, FSPropagationType, FSInheritedFrom, FSEffectivePermission, FSPermissions, AccountLogonName, AccLogonName, FS_FileOrFolderParentPath, AccessibilityState, FS_SharePath)
     End Function
 
     ''' <summary>
@@ -578,16 +521,22 @@ Partial Public Class BuiltinReports
         Return strText.ToUpper().Contains(strPart.ToUpper())
     End Function
 
-    ''' <summary>Runs one statement the report writers built against the SQL Server report database strDatabase.</summary>
-    Private Function ExecuteSQLNonQueryForNTFSDataCom(ByVal strDatabase As String, ByVal strSQL As String, ByVal strFunctionName As String) As Boolean
+    ''' <summary>Runs one statement the report writers built against the SQL Server report database strDatabase, with arrValues as its parameters.</summary>
+    Private Function ExecuteSQLNonQueryForNTFSDataCom(ByVal strDatabase As String, ByVal strSQL As String, ByVal strFunctionName As String, ByVal ParamArray arrValues() As String) As Boolean
+        Return WriteOnSQLConnection(strDatabase, strFunctionName, Function(ConnSql)
+                                                                    Using objCmd As New SqlClient.SqlCommand(strSQL, ConnSql)
+                                                                        AddTextParameters(objCmd, arrValues)
+                                                                        objCmd.ExecuteNonQuery()
+                                                                        Return True
+                                                                    End Using
+                                                                End Function)
+    End Function
+
+    ''' <summary>Runs fnWrite on a connection of its own to the SQL Server database strDatabase; an error is logged under strFunctionName.</summary>
+    Private Function WriteOnSQLConnection(ByVal strDatabase As String, ByVal strFunctionName As String, ByVal fnWrite As Func(Of SqlClient.SqlConnection, Boolean)) As Boolean
         Dim ConnSql As SqlClient.SqlConnection = Nothing
         Try
-            If HfayH.HYMIw.OpenSQLConnection(ConnSql, strDatabase) Then
-                Using objCmd As New SqlClient.SqlCommand(strSQL, ConnSql)
-                    objCmd.ExecuteNonQuery()
-                    Return True
-                End Using
-            End If
+            If HfayH.HYMIw.OpenSQLConnection(ConnSql, strDatabase) Then Return fnWrite(ConnSql)
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", strFunctionName)
         Finally
@@ -599,35 +548,13 @@ Partial Public Class BuiltinReports
     ''' <summary>StoreFileProperties' SQL Server write: one file or folder row of the main table.</summary>
     Private Function StoreFileProperties_File(ByVal tableName As String, ByVal hostName As String, ByVal shareName As String, ByVal folderName As String, ByVal folderType As String, ByVal fullPath As String, ByVal ownerName As String, ByVal trimLongPath As Boolean) As Boolean
         Dim locationPath As String = String.Empty
-        Dim ConnSql As SqlClient.SqlConnection = Nothing
-        Try
-            GetLocationPath(fullPath, locationPath, trimLongPath)
-            If HfayH.HYMIw.OpenSQLConnection(ConnSql, ADConnectionManager.GetSQLDBName()) Then
-                Using objCmd As New SqlClient.SqlCommand("Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & tableName & "([Host Name],[Share Name],[Folder/File Name],[Folder/File Type],[Folder/File Path],[Owner],[Share Path],[Full Path]) values (@p0,@p1,@p2,@p3,@p4,@p5,@p6,@p7)", ConnSql)
-                    AddTextParameters(objCmd, hostName, shareName, folderName, folderType, locationPath, ownerName, strShareUNCPath, fullPath)
-                    objCmd.ExecuteNonQuery()
-                    Return True
-                End Using
-            End If
-        Catch ex As Exception
-            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "StoreFileProperties_File")
-        Finally
-            HfayH.HYMIw.CloseSQLConnection(ConnSql, True)
-        End Try
-        Return False
+        GetLocationPath(fullPath, locationPath, trimLongPath)
+        Return ExecuteSQLNonQueryForNTFSDataCom(ADConnectionManager.GetSQLDBName(), "Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & tableName & "([Host Name],[Share Name],[Folder/File Name],[Folder/File Type],[Folder/File Path],[Owner],[Share Path],[Full Path]) values (@p0,@p1,@p2,@p3,@p4,@p5,@p6,@p7)", "StoreFileProperties_File", hostName, shareName, folderName, folderType, locationPath, ownerName, strShareUNCPath, fullPath)
     End Function
 
     ''' <summary>StoreEffectivePermissionForUserSQL on a connection of its own.</summary>
     Private Function StoreEffectivePermissionForUserSQL(ByVal tableName As String, ByVal hostName As String, ByVal shareName As String, ByVal folderName As String, ByVal folderPath As String, ByVal userGroupName As String, ByVal effectivePermissions As String, ByVal extraInfo1 As String, ByVal extraInfo2 As String, ByVal accountType As String, ByVal inheritanceType As String, ByVal members As String, ByVal memberType As String, ByVal subGroupMembers As String, ByVal trimLongPath As Boolean) As Boolean
-        Dim ConnSql As SqlClient.SqlConnection = Nothing
-        Try
-            If HfayH.HYMIw.OpenSQLConnection(ConnSql, ADConnectionManager.GetSQLDBName()) Then
-                Return StoreEffectivePermissionForUserSQL(ConnSql, tableName, hostName, shareName, folderName, folderPath, userGroupName, effectivePermissions, extraInfo1, extraInfo2, accountType, inheritanceType, members, memberType, subGroupMembers, trimLongPath)
-            End If
-        Finally
-            HfayH.HYMIw.CloseSQLConnection(ConnSql, True)
-        End Try
-        Return False
+        Return WriteOnSQLConnection(ADConnectionManager.GetSQLDBName(), "StoreEffectivePermissionForUserSQL", Function(ConnSql) StoreEffectivePermissionForUserSQL(ConnSql, tableName, hostName, shareName, folderName, folderPath, userGroupName, effectivePermissions, extraInfo1, extraInfo2, accountType, inheritanceType, members, memberType, subGroupMembers, trimLongPath))
     End Function
 
     ''' <summary>Writes one effective-permission row queued by StoreEffectivePermissionForUser.</summary>
@@ -1358,8 +1285,13 @@ Partial Public Class BuiltinReports
 
     ''' <summary>The file permissions report of the shares: every file's permission rows (ProcessDirectoryWithFile).</summary>
     Public Function GetSharePermisisonsForFiles(ByVal varShareFoldersList As Object(), ByVal varEnumShareFolderslevel As Object(), ByVal varSubFolderlevelList As Object(), ByVal strTableName1 As String, ByVal strTableName2 As String, ByVal blnHideIdenticalPermissons As Boolean, ByVal varShareDomainList As Object(), Optional ByVal varEnumIncludeUptoList As Object() = Nothing, Optional ByVal varEnumIncludeOnlyonList As Object() = Nothing, Optional ByVal varEnumIncludeAfterList As Object() = Nothing, Optional ByVal varEnumIncludeLeafList As Object() = Nothing) As Task
+        Return ProcessSharesWithFileAsync(False, varShareFoldersList, varEnumShareFolderslevel, varSubFolderlevelList, strTableName1, strTableName2, blnHideIdenticalPermissons, varShareDomainList)
+    End Function
+
+    ''' <summary>ProcessDirectoryWithFile over each share on a task of its own, as a search report when blnSearchReport is set.</summary>
+    Private Function ProcessSharesWithFileAsync(ByVal blnSearchReport As Boolean, ByVal varShareFoldersList As Object(), ByVal varEnumShareFolderslevel As Object(), ByVal varSubFolderlevelList As Object(), ByVal strTableName1 As String, ByVal strTableName2 As String, ByVal blnHideIdenticalPermissons As Boolean, ByVal varShareDomainList As Object()) As Task
         Return Task.Run(Sub()
-                            IsSearchReport = False
+                            IsSearchReport = blnSearchReport
                             ForEachReportShare(varShareFoldersList, varEnumShareFolderslevel, varSubFolderlevelList, strTableName1, strTableName2, varShareDomainList, Sub(strShare, strServer, blnSub, strDomain) ProcessDirectoryWithFile(strShare, strServer, blnHideIdenticalPermissons, blnSub, strDomain))
                         End Sub)
     End Function
@@ -1369,35 +1301,28 @@ Partial Public Class BuiltinReports
     ''' report); the level lists are taken as GetSharePermisisonsForFiles takes them.
     ''' </summary>
     Public Function SearchShareFileAuditPermissions(ByVal varShareFoldersList As Object(), ByVal varEnumShareFolderslevel As Object(), ByVal varSubFolderlevelList As Object(), ByVal strTableName1 As String, ByVal strTableName2 As String, ByVal blnHideIdenticalPermissons As Boolean, ByVal varShareDomainList As Object(), Optional ByVal varEnumIncludeUptoList As Object() = Nothing, Optional ByVal varEnumIncludeOnlyonList As Object() = Nothing, Optional ByVal varEnumIncludeAfterList As Object() = Nothing, Optional ByVal varEnumIncludeLeafList As Object() = Nothing) As Task
-        Return Task.Run(Sub()
-                            IsSearchReport = True
-                            ForEachReportShare(varShareFoldersList, varEnumShareFolderslevel, varSubFolderlevelList, strTableName1, strTableName2, varShareDomainList, Sub(strShare, strServer, blnSub, strDomain) ProcessDirectoryWithFile(strShare, strServer, blnHideIdenticalPermissons, blnSub, strDomain))
-                        End Sub)
+        Return ProcessSharesWithFileAsync(True, varShareFoldersList, varEnumShareFolderslevel, varSubFolderlevelList, strTableName1, strTableName2, blnHideIdenticalPermissons, varShareDomainList)
     End Function
 
     ''' <summary>The audit search over the shares' folders: each folder's audit entries (GetFileListedAuditPermission).</summary>
     Public Function SearchSharedFolderAuditPermissions(ByVal varShareFoldersList As Object(), ByVal varEnumShareFolderslevel As Object(), ByVal varSubFolderlevelList As Object(), ByVal strTableName1 As String, ByVal strTableName2 As String, ByVal blnHideIdenticalPermissons As Boolean, ByVal varShareDomainList As Object(), Optional ByVal varEnumIncludeUptoList As Object() = Nothing, Optional ByVal varEnumIncludeOnlyonList As Object() = Nothing, Optional ByVal varEnumIncludeAfterList As Object() = Nothing, Optional ByVal varEnumIncludeLeafList As Object() = Nothing) As Task
-        Return Task.Run(Sub()
-                            ForEachReportShare(varShareFoldersList, varEnumShareFolderslevel, varSubFolderlevelList, strTableName1, strTableName2, varShareDomainList,
-                                               Sub(strShare, strServer, blnSub, strDomain)
-                                                   Dim lstFolders As New List(Of String)
-                                                   TraverseSubFolders(strShare, IIf(blnSub, Subfolderlevel, 0), lstFolders)
-                                                   For Each strFolder As String In lstFolders
-                                                       GetFileListedAuditPermission(strServer, strFolder, blnHideIdenticalPermissons)
-                                                   Next
-                                               End Sub)
-                        End Sub)
+        Return ForEachReportFolderAsync(varShareFoldersList, varEnumShareFolderslevel, varSubFolderlevelList, strTableName1, strTableName2, varShareDomainList, Sub(strServer, strFolder, strDomain) GetFileListedAuditPermission(strServer, strFolder, blnHideIdenticalPermissons))
     End Function
 
     ''' <summary>The nested-group folder permissions report of the shares (GetFolderObjectPermissionsForNestedGroupMembers per folder).</summary>
     Public Function GetSharesPermissionsForFoldersForNestedGroupMembers(ByVal varShareFoldersList As Object(), ByVal varEnumShareFolderslevel As Object(), ByVal varSubFolderlevelList As Object(), ByVal strTableName1 As String, ByVal strTableName2 As String, ByVal blnHideIdenticalPermissons As Boolean, ByVal varShareDomainList As Object(), Optional ByVal varEnumIncludeUptoList As Object() = Nothing, Optional ByVal varEnumIncludeOnlyonList As Object() = Nothing, Optional ByVal varEnumIncludeAfterList As Object() = Nothing, Optional ByVal varEnumIncludeLeafList As Object() = Nothing) As Task
+        Return ForEachReportFolderAsync(varShareFoldersList, varEnumShareFolderslevel, varSubFolderlevelList, strTableName1, strTableName2, varShareDomainList, Sub(strServer, strFolder, strDomain) GetFolderObjectPermissionsForNestedGroupMembers(strServer, strFolder, blnHideIdenticalPermissons, strDomain))
+    End Function
+
+    ''' <summary>ForEachReportShare on a task of its own, calling actFolder(server, folder, domain) for each folder of a share down to its sub-folder level.</summary>
+    Private Function ForEachReportFolderAsync(ByVal varShareFoldersList As Object(), ByVal varEnumShareFolderslevel As Object(), ByVal varSubFolderlevelList As Object(), ByVal strTableName1 As String, ByVal strTableName2 As String, ByVal varShareDomainList As Object(), ByVal actFolder As Action(Of String, String, String)) As Task
         Return Task.Run(Sub()
                             ForEachReportShare(varShareFoldersList, varEnumShareFolderslevel, varSubFolderlevelList, strTableName1, strTableName2, varShareDomainList,
                                                Sub(strShare, strServer, blnSub, strDomain)
                                                    Dim lstFolders As New List(Of String)
                                                    TraverseSubFolders(strShare, IIf(blnSub, Subfolderlevel, 0), lstFolders)
                                                    For Each strFolder As String In lstFolders
-                                                       GetFolderObjectPermissionsForNestedGroupMembers(strServer, strFolder, blnHideIdenticalPermissons, strDomain)
+                                                       actFolder(strServer, strFolder, strDomain)
                                                    Next
                                                End Sub)
                         End Sub)
@@ -1716,55 +1641,47 @@ Partial Public Class BuiltinReports
 
     ''' <summary>The folder and, with blnEnumSubFolders, every folder under it.</summary>
     Private Function ProcessDirectoryForEffectiveFileAsync(ByVal strTargetDirectory As String, ByVal strServerName As String, ByVal blnHideSamePermissions As Boolean, ByVal blnEnumSubFolders As Boolean, ByVal strDomainName As String) As Task
+        Return ProcessEffectiveFileFoldersAsync(Sub(lstFolders)
+                                                    lstFolders.Add(strTargetDirectory)
+                                                    If blnEnumSubFolders Then
+                                                        Try
+                                                            lstFolders.AddRange(System.IO.Directory.GetDirectories(strTargetDirectory, "*", System.IO.SearchOption.AllDirectories))
+                                                        Catch ex As Exception
+                                                            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "ProcessDirectoryForEffectiveFileAsync")
+                                                        End Try
+                                                    End If
+                                                End Sub, strServerName, blnHideSamePermissions, strDomainName)
+    End Function
+
+    ''' <summary>ProcessEffectiveFileFolders, on a task of its own, on the folders fillFolders lists.</summary>
+    Private Function ProcessEffectiveFileFoldersAsync(ByVal fillFolders As Action(Of List(Of String)), ByVal strServerName As String, ByVal blnHideSamePermissions As Boolean, ByVal strDomainName As String) As Task
         Return Task.Run(Sub()
-                            Dim lstFolders As New List(Of String) From {strTargetDirectory}
-                            If blnEnumSubFolders Then
-                                Try
-                                    lstFolders.AddRange(System.IO.Directory.GetDirectories(strTargetDirectory, "*", System.IO.SearchOption.AllDirectories))
-                                Catch ex As Exception
-                                    WriteToLog(Err.Number, ex.Message, "Built-in Reports", "ProcessDirectoryForEffectiveFileAsync")
-                                End Try
-                            End If
+                            Dim lstFolders As New List(Of String)
+                            fillFolders(lstFolders)
                             ProcessEffectiveFileFolders(lstFolders, strServerName, blnHideSamePermissions, strDomainName)
                         End Sub)
     End Function
 
     ''' <summary>The folder and its sub-folders down to lngSubFolderLevel levels below lngLevel.</summary>
     Private Function ProcessDirectoryForEffectiveFileAsyncUpto(ByVal lngLevel As Long, ByVal lngSubFolderLevel As Long, ByVal strTargetDirectory As String, ByVal strServerName As String, ByVal blnHideSamePermissions As Boolean, ByVal strDomainName As String) As Task
-        Return Task.Run(Sub()
-                            Dim lstFolders As New List(Of String)
-                            TraverseSubFolders(strTargetDirectory, lngSubFolderLevel - lngLevel, lstFolders)
-                            ProcessEffectiveFileFolders(lstFolders, strServerName, blnHideSamePermissions, strDomainName)
-                        End Sub)
+        Return ProcessEffectiveFileFoldersAsync(Sub(lstFolders) TraverseSubFolders(strTargetDirectory, lngSubFolderLevel - lngLevel, lstFolders), strServerName, blnHideSamePermissions, strDomainName)
     End Function
 
     ''' <summary>Only the sub-folders at level lngSubFolderLevel.</summary>
     Private Function ProcessDirectoryForEffectiveFileOnlyLevelAsync(ByVal lngLevel As Long, ByVal lngSubFolderLevel As Long, ByVal strTargetDirectory As String, ByVal strServerName As String, ByVal blnHideSamePermissions As Boolean, ByVal strDomainName As String) As Task
-        Return Task.Run(Sub()
-                            Dim lstFolders As New List(Of String)
-                            Subfolderlevel = CInt(lngSubFolderLevel)
-                            TraverseSubFoldersOnlyOn(strTargetDirectory, CInt(lngLevel), lstFolders)
-                            ProcessEffectiveFileFolders(lstFolders, strServerName, blnHideSamePermissions, strDomainName)
-                        End Sub)
+        Subfolderlevel = CInt(lngSubFolderLevel)
+        Return ProcessEffectiveFileFoldersAsync(Sub(lstFolders) TraverseSubFoldersOnlyOn(strTargetDirectory, CInt(lngLevel), lstFolders), strServerName, blnHideSamePermissions, strDomainName)
     End Function
 
     ''' <summary>The sub-folders below level lngSubFolderLevel.</summary>
     Private Function ProcessDirectoryForEffectiveFileAfterLevelAsync(ByVal lngLevel As Long, ByVal lngSubFolderLevel As Long, ByVal strTargetDirectory As String, ByVal strServerName As String, ByVal blnHideSamePermissions As Boolean, ByVal strDomainName As String) As Task
-        Return Task.Run(Sub()
-                            Dim lstFolders As New List(Of String)
-                            Subfolderlevel = CInt(lngSubFolderLevel)
-                            TraverseSubFoldersAfter(strTargetDirectory, CInt(lngLevel), lstFolders)
-                            ProcessEffectiveFileFolders(lstFolders, strServerName, blnHideSamePermissions, strDomainName)
-                        End Sub)
+        Subfolderlevel = CInt(lngSubFolderLevel)
+        Return ProcessEffectiveFileFoldersAsync(Sub(lstFolders) TraverseSubFoldersAfter(strTargetDirectory, CInt(lngLevel), lstFolders), strServerName, blnHideSamePermissions, strDomainName)
     End Function
 
     ''' <summary>The leaf folders (those without sub-folders) under the folder.</summary>
     Private Function ProcessDirectoryForEffectiveFileLeafLevelAsync(ByVal lngLevel As Long, ByVal lngSubFolderLevel As Long, ByVal strTargetDirectory As String, ByVal strServerName As String, ByVal blnHideSamePermissions As Boolean, ByVal strDomainName As String) As Task
-        Return Task.Run(Sub()
-                            Dim lstFolders As New List(Of String)
-                            TraverseSubFoldersOnLeaf(strTargetDirectory, lstFolders)
-                            ProcessEffectiveFileFolders(lstFolders, strServerName, blnHideSamePermissions, strDomainName)
-                        End Sub)
+        Return ProcessEffectiveFileFoldersAsync(Sub(lstFolders) TraverseSubFoldersOnLeaf(strTargetDirectory, lstFolders), strServerName, blnHideSamePermissions, strDomainName)
     End Function
 
     ''' <summary>
