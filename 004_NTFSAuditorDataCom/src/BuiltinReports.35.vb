@@ -5,7 +5,7 @@ Imports NTFSSecurityManagementSuiteCommon
 Partial Public Class BuiltinReports
 
     Private Setcondition_Active As Boolean
-    Private dtCSVSource As DataTable
+    Private dtCSVSource As New DataTable
 
     Dim bufferBlockFolderDetails As BufferBlock(Of ReportStruct)
     Dim actionBlockFolderDetails As ActionBlock(Of ReportStruct)

@@ -8,7 +8,7 @@ Imports NTFSSecurityManagementSuiteCommon
 
 Partial Public Class BuiltinReports
     Private I67aRZ As Boolean
-    Private q9GUcZ As DataTable
+    Private q9GUcZ As New DataTable
 
 
     Private Sub ConvertHTMLToDataTable(ByVal ReportPath As String)

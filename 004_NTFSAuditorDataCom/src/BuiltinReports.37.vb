@@ -36,11 +36,11 @@ Partial Public Class BuiltinReports
                 I67aRZ = True
 
                 If String.Equals(StrExt, ".CSV", StringComparison.InvariantCultureIgnoreCase) Then
-                    ResultToCSVExport(strExportFilePath)
+                    ConvertCSVToDataTable(strExportFilePath) : UUSharedFolderDattable = dtCSVSource
                 ElseIf String.Equals(StrExt, ".HTML", StringComparison.InvariantCultureIgnoreCase) Then
-                    htmlResultToCSVExport(strExportFilePath)
+                    ConvertHTMLToDataTable(strExportFilePath) : UUSharedFolderDattable = q9GUcZ
                 ElseIf String.Equals(StrExt, ".XLSX", StringComparison.InvariantCultureIgnoreCase) Then
-                    xlsxResultToCSVExport(strExportFilePath)
+                    ConvertXLSXToDataTable(strExportFilePath) : UUSharedFolderDattable = q9GUcZ
                 End If
             End If
 
@@ -86,13 +86,14 @@ Partial Public Class BuiltinReports
 
 
             Dim BlnConnectionResult As Boolean = False
-            Dim enumConnectionStatus As ConnectionStatus
+            Dim enumConnectionStatus As mVariables.ConMGRConnectionStatusEnum
             Dim connAsInfo As Object = Nothing
             Dim blnLoginCanceled As Boolean
             Dim objConnConnInfo As Object = Nothing
             Dim connectAsInfoObject As Object = Nothing
 
             ep = strFolderName
+            baseuncpath = strFolderName
 
 
             ' The domain controller lookup below runs only when the share's domain differs from
@@ -130,7 +131,7 @@ Partial Public Class BuiltinReports
                     Call WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "FindSubFolderPermissions")
                 End If
             End If
-            enumConnectionStatus = ConnectionStatus.ConMGRConnectionStatusNotConnected
+            enumConnectionStatus = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected
 
 
             BlnConnectionResult = True
@@ -149,20 +150,20 @@ Partial Public Class BuiltinReports
                     Dim objConnectionStatus As Object = xW9ZbZ.GetConnectionStatus(AssignedDomainName)
                     Dim connObj As Object = Nothing
                     If xW9ZbZ.GetConnectionObject(AssignedDomainName, connObj) Then
-                        OnDZoZ = connObj.GetInfo(ConnectionProperties.ConMGRPropertyUserName)
-                        LfNrPZ = connObj.GetInfo(ConnectionProperties.ConMGRPropertyPassword)
+                        OnDZoZ = connObj.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                        LfNrPZ = connObj.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                         connObj = Nothing
                     End If
                     ' A domain whose login was already cancelled is not offered another connection
                     ' attempt.
-                    If Not objConnectionStatus = ConnectionProperties.ConMGRPropertyLoginCanceled Then
+                    If Not objConnectionStatus = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled Then
                         bStHM = ConnectToComputer(xW9ZbZ, AssignedDomainName, AssignedDomainController, "root\cimv2", OnDZoZ, LfNrPZ, objConnConnInfo, BlnConnectionResult, MainWindowHandle, enumConnectionStatus, blnLoginCanceled, connectAsInfoObject, BlnstoreUserCredentials)
                         ' After a cancelled prompt, OnDZoZ and LfNrPZ are reloaded from any
                         ' connection object already held for the domain.
                         If blnLoginCanceled Then
                             If (xW9ZbZ.GetConnectionObject(AssignedDomainName, connAsInfo)) Then
-                                OnDZoZ = connAsInfo.GetInfo(ConnectionProperties.ConMGRPropertyUserName)
-                                LfNrPZ = connAsInfo.GetInfo(ConnectionProperties.ConMGRPropertyPassword)
+                                OnDZoZ = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                                LfNrPZ = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                                 connAsInfo = Nothing
                             End If
                         End If
@@ -173,7 +174,7 @@ Partial Public Class BuiltinReports
             End If
 
 
-            WriteToStateFile(ep, ep, "", False, False)
+            ShowDetailedProgressTrack(ep, ep, "", False, False)
 
 
             ' The share folder itself is always collected first, whichever depth option is chosen.
@@ -193,7 +194,7 @@ Partial Public Class BuiltinReports
                             Exit Sub
                         End If
 
-                        WriteToStateFile(ep, Path.GetFileName(subFolderName), "", False, False)
+                        ShowDetailedProgressTrack(ep, Path.GetFileName(subFolderName), "", False, False)
                         ' Case-sensitive ordinal comparison. A path that differs from
                         ' strFolderName only in case would be collected twice, although
                         ' IsAlreadyFoldersUpdated also guards against duplicates.
@@ -213,7 +214,7 @@ Partial Public Class BuiltinReports
                             fsTfN = True
                             Exit Sub
                         End If
-                        WriteToStateFile(ep, Path.GetFileName(subFolderName), "", False, False)
+                        ShowDetailedProgressTrack(ep, Path.GetFileName(subFolderName), "", False, False)
                         If Not String.Equals(strFolderName, subFolderName) Then
                             fPwFHZ = subFolderName
                             strServerName = GetServerNameFromUNCPath(subFolderName)
@@ -230,7 +231,7 @@ Partial Public Class BuiltinReports
                             Exit Sub
                         End If
 
-                        WriteToStateFile(ep, Path.GetFileName(subFolderName), "", False, False)
+                        ShowDetailedProgressTrack(ep, Path.GetFileName(subFolderName), "", False, False)
                         If Not String.Equals(strFolderName, subFolderName) Then
                             strServerName = GetServerNameFromUNCPath(subFolderName)
                             GetSubListedBaseFolderForCompareACLsExport(strServerName, subFolderName, strShareDomainname)
@@ -248,7 +249,7 @@ Partial Public Class BuiltinReports
                             Exit Sub
                         End If
 
-                        WriteToStateFile(ep, Path.GetFileName(subFolderName), "", False, False)
+                        ShowDetailedProgressTrack(ep, Path.GetFileName(subFolderName), "", False, False)
                         If Not String.Equals(strFolderName, subFolderName) Then
                             strServerName = GetServerNameFromUNCPath(subFolderName)
 
@@ -378,13 +379,13 @@ Partial Public Class BuiltinReports
         Try
             Dim ArrOpenSubFolderName As String()
 
-            ' Whether strFolderName is the share root is decided against strSharePath, not against
+            ' Whether strFolderName is the share root is decided against ep (the share), not against
             ' any parameter.
-            strshareName = GetShareFolderNameFromUNCPath(strSharePath)
+            strshareName = GetShareFolderNameFromUNCPath(ep)
             strshareName = System.IO.Path.GetFileName(strshareName)
 
-            If String.Equals(strSharePath, strFolderName) Then
-                StrFolder = strSharePath
+            If String.Equals(ep, strFolderName) Then
+                StrFolder = ep
                 StrPrevShareName = GetShareFolderNameFromUNCPath(strFolderName)
                 StrPrevShareName = System.IO.Path.GetFileName(StrPrevShareName)
             Else
@@ -408,7 +409,7 @@ Partial Public Class BuiltinReports
             ' Returns both explicit and inherited entries, identified by SID, so no account-name
             ' lookup is needed here.
             AccessRuleCollection = objDirDInfoAccess.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
-            FormatACLString(objDirDInfoAccess, strServerName, strAccessStatus)
+            GetFolderOwner(objDirDInfoAccess, strServerName, strAccessStatus)
 
 
             ' Only in non-interactive runs is each folder path written to the validator stream and
@@ -422,9 +423,9 @@ Partial Public Class BuiltinReports
             ' when the primary record insert reports success.
             If (IsAlreadyFoldersUpdated(strFolderName) = False) Then
 
-                If InsertPrimaryTableRecordForCompareACLs(MainTable, strServerName, strshareName, StrPrevShareName, strFolderName, strAccessStatus, False) = True Then
+                If StoreBasicCompareFolderProperties(MainTable, strServerName, strshareName, StrPrevShareName, strFolderName, strAccessStatus, False) = True Then
 
-                    PrepareDataForInsertingIntoPrimaryTableForCompareACLs(strshareName, StrPrevShareName, strFolderName, strServerName, strAccessStatus, strShareDomainname)
+                    GetBaseSharedFolderAceListForCompareACLs(strshareName, StrPrevShareName, strFolderName, strServerName, strAccessStatus, strShareDomainname)
                 End If
 
             End If

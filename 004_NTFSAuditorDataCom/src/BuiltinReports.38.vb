@@ -17,10 +17,10 @@ Partial Public Class BuiltinReports
 
 #Region "Variables"
     Private inter As Integer
-    Private NFFPDbView As ListView
-    Private Dbdt As DataTable
-    Private SharedFolderDattable As DataTable
-    Private UUSharedFolderDattable As DataTable
+    Private NFFPDbView As New ListView
+    Private Dbdt As New DataTable
+    Private SharedFolderDattable As New DataTable
+    Private UUSharedFolderDattable As New DataTable
     Private baseuncpath As String
 
     ''' <summary>
@@ -98,7 +98,7 @@ Partial Public Class BuiltinReports
             Else
                 uncFolderACes = dirSecUNCBind.GetAccessRules(True, True, GetType(SecurityIdentifier))
             End If
-            uncsharename = GetShareFolderNameFromUNCPath(localuncpath)
+            uncsharename = GetShareFolderNameFromUNCPath(baseuncpath)
             uncsharename = System.IO.Path.GetFileName(uncsharename)
 
             ' This must run after the ACL is read from the original path. The folder path written
@@ -113,12 +113,12 @@ Partial Public Class BuiltinReports
 
             For Each rootFolderFar As FileSystemAccessRule In uncFolderACes
 
-                PopulateUserNameAndDomainName(rootFolderFar.IdentityReference, ServerName, userAndGroupName, "", "")
+                TranslateAccountSid(rootFolderFar.IdentityReference, ServerName, userAndGroupName, "", "")
                 ' Reset before each rule so a value left by the previous rule does not decide how
                 ' this rule's rights text is built.
                 included_ace_count = False
 
-                fsRightsValue = GetRightsByAccessControl(rootFolderFar.FileSystemRights, included_ace_count, folder_owner)
+                fsRightsValue = InterpretAccessMaskBasicRights(rootFolderFar.FileSystemRights, included_ace_count, folder_owner)
 
                 propagate = GetApplyTo(rootFolderFar.InheritanceFlags, rootFolderFar.PropagationFlags, sourceuncpath)
 
@@ -173,7 +173,7 @@ Partial Public Class BuiltinReports
 
             Next
 
-            SetFilePermissionAttrib()
+            objShow_ACL_listView = NFFPDbView : ShowPermissions()
 
             Dim itemsCount1 As Integer = NFFPDbView.Items.Count
             For inter = 0 To itemsCount1 - 1
@@ -202,7 +202,7 @@ Partial Public Class BuiltinReports
 
             Else
                 If Dbdt.Rows.Count > 0 And SharedFolderDattable.Rows.Count > 0 Then
-                    WriteCompareResultToTable(Dbdt, SharedFolderDattable)
+                    CompareExportAndSharedFolderDataTables(Dbdt, SharedFolderDattable)
                 End If
             End If
 

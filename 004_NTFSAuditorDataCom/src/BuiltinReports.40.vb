@@ -389,7 +389,7 @@ lables4:
                 ' indices are neither connected nor recorded.
                 If Not boolGetPermissions Then
                     strServerName = GetServerNameFromUNCPath(CStr(varShareFolderList(iLevel)))
-                    ConnectToEntryLevel(strServerName, CStr(varShareFolderList(iLevel)), CStr(varShareDomainList(iLevel)))
+                    GetFoldersPermissionsForCompareACLs(strServerName, CStr(varShareFolderList(iLevel)), CStr(varShareDomainList(iLevel)))
                 Else
                     Exit For
                 End If
@@ -400,7 +400,7 @@ lables4:
             If IncludeSubFolder Then
                 string_List.Add(strDomainName)
                 string_List.Add(strDomainName1)
-                GetSubFoldersPermissionsForCompareACLs(strCompareSharePath, strCompareFolderPath, varApplyUptoShareFolderslevel(0), varOnlyOnShareFolderslevel(0), varAfterShareFolderslevel(0), varLeafShareFolderslevel(0), varSubFolderlevelList(0), string_List)
+                GetSubFolderListPermissionForCompareACLs(strCompareSharePath, strCompareFolderPath, varApplyUptoShareFolderslevel(0), varOnlyOnShareFolderslevel(0), varAfterShareFolderslevel(0), varLeafShareFolderslevel(0), varSubFolderlevelList(0), string_List)
             End If
 
         Catch ex As Exception

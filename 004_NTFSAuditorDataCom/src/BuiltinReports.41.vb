@@ -4,11 +4,11 @@ Imports System.Security.AccessControl
 Partial Public Class BuiltinReports
 
     Private ei As Integer
-    Private ej As System.Windows.Forms.ListView
+    Private ej As New System.Windows.Forms.ListView
     Private ek As String
     Private Uj1F8 As String
     Private VaNfk As String
-    Private el As System.Data.DataTable
+    Private el As New System.Data.DataTable
 
 #Region "Compare ACLs"
 
@@ -20,7 +20,7 @@ Partial Public Class BuiltinReports
         Dim bProcessEnable As Boolean
         Dim exitAssign As Boolean = False
         Dim bIsSameDomain As Boolean
-        Dim res As NTFSSecurityManagementSuiteCommon.ConnectionManager.ConnectionStatus
+        Dim res As mVariables.ConMGRConnectionStatusEnum
         Dim btn_Ok_Value As Object
         Dim Type As Object
         Dim arlist_Dest As New List(Of String)
@@ -66,7 +66,7 @@ Partial Public Class BuiltinReports
                     Me.WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "FindSubFolderPermissions")
                 End If
             End If
-            res = NTFSSecurityManagementSuiteCommon.ConnectionManager.ConnectionStatus.ConMGRConnectionStatusNotConnected
+            res = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected
             bProcessEnable = True
             If Me.IsInteractive = "Y" Then
                 If Not String.IsNullOrEmpty(AssignedDomainName) Then
@@ -80,21 +80,21 @@ Partial Public Class BuiltinReports
                     ConnStatus = xW9ZbZ.GetConnectionStatus(AssignedDomainName)
                     btn_Ok_Value_Dest = Nothing
                     If xW9ZbZ.GetConnectionObject(AssignedDomainName, btn_Ok_Value_Dest) Then
-                        OnDZoZ = btn_Ok_Value_Dest.GetInfo(NTFSSecurityManagementSuiteCommon.ConnectionManager.ConnectionMgrProperty.ConMGRPropertyUserName)
-                        LfNrPZ = btn_Ok_Value_Dest.GetInfo(NTFSSecurityManagementSuiteCommon.ConnectionManager.ConnectionMgrProperty.ConMGRPropertyPassword)
+                        OnDZoZ = btn_Ok_Value_Dest.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                        LfNrPZ = btn_Ok_Value_Dest.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                         btn_Ok_Value_Dest = Nothing
                     End If
                     ' A cancelled login skips the connect, leaving bStHM as the previous call set
                     ' it.
-                    If Not (ConnStatus = NTFSSecurityManagementSuiteCommon.ConnectionManager.ConnectionMgrProperty.ConMGRPropertyLoginCanceled) Then
+                    If Not (ConnStatus = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled) Then
                         bStHM = ConnectToComputer(xW9ZbZ, AssignedDomainName, AssignedDomainController, "root\cimv2", OnDZoZ, LfNrPZ, Type, bProcessEnable, Me.MainWindowHandle, res, exitAssign, wnd_h, b_Is_LocalHost_Dest)
                         ' exitAssign can only change through ConnectToComputer. When it is set,
                         ' credentials are re-read from the stored connection object and replace
                         ' those passed in.
                         If exitAssign = True Then
                             If xW9ZbZ.GetConnectionObject(AssignedDomainName, btn_Ok_Value) Then
-                                OnDZoZ = btn_Ok_Value.GetInfo(NTFSSecurityManagementSuiteCommon.ConnectionManager.ConnectionMgrProperty.ConMGRPropertyUserName)
-                                LfNrPZ = btn_Ok_Value.GetInfo(NTFSSecurityManagementSuiteCommon.ConnectionManager.ConnectionMgrProperty.ConMGRPropertyPassword)
+                                OnDZoZ = btn_Ok_Value.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                                LfNrPZ = btn_Ok_Value.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                                 btn_Ok_Value = Nothing
                             End If
                         End If
@@ -110,7 +110,7 @@ Partial Public Class BuiltinReports
             ' A header row with the path in both columns is written when the path equals either
             ' Uj1F8 or VaNfk. The read below happens either way.
             If (String.Equals(Uj1F8, str_DestPath, StringComparison.InvariantCultureIgnoreCase) Or String.Equals(VaNfk, str_DestPath, StringComparison.InvariantCultureIgnoreCase)) Then
-                WriteToCompareACLsReportResult(ep, ep, "", False, False)
+                ShowDetailedProgressTrack(ep, ep, "", False, False)
             End If
             GetFolderObjectPermissionsForCompareACLs(str_RootPath, str_DestPath, str_DestinationDomainName)
         Catch ex As Exception
@@ -139,8 +139,8 @@ Partial Public Class BuiltinReports
             ' Only the first set flag in this order is honoured: folder paths, share permissions,
             ' read-own, change. None runs unless IncludeSubFolder is set.
             If Me.IncludeSubFolder And chkFolderPaths Then
-                GetSubFolderListPermissionForMoved_DeletedFolder(str_RootPath, 0, arlist_Src)
-                GetSubFolderListPermissionForMoved_DeletedFolder(str_DestPath, 0, arlist_Dest)
+                ProcessFoldersUptoNLevels(str_RootPath, 0, arlist_Src)
+                ProcessFoldersUptoNLevels(str_DestPath, 0, arlist_Dest)
                 ' Every source folder is tried against every target folder and paired by last name
                 ' alone, ignoring case and depth. Three source folders named "Data" and two target
                 ' ones give six pairs.
@@ -156,7 +156,7 @@ Partial Public Class BuiltinReports
                             If String.Equals(System.IO.Path.GetFileName(path), System.IO.Path.GetFileName(dest_Path), StringComparison.InvariantCultureIgnoreCase) Then
                                 spSource = path.Split("\"c)
                                 spDest = dest_Path.Split("\"c)
-                                WriteToCompareACLsReportResult(Uj1F8, System.IO.Path.GetFileName(path), "", False, False)
+                                ShowDetailedProgressTrack(Uj1F8, System.IO.Path.GetFileName(path), "", False, False)
                                 ' Ordinal compare. The root folder itself is not read again, but
                                 ' its header row above is still written.
                                 If Not (String.Equals(str_RootPath, path)) Then
@@ -167,7 +167,7 @@ Partial Public Class BuiltinReports
                                     ' parameter name.
                                     Me.GetFoldersPermissionsForCompareACLs(errPath, path, sourcePath)
                                 End If
-                                WriteToCompareACLsReportResult(VaNfk, System.IO.Path.GetFileName(dest_Path), "", False, False)
+                                ShowDetailedProgressTrack(VaNfk, System.IO.Path.GetFileName(dest_Path), "", False, False)
                                 If Not (String.Equals(str_DestPath, dest_Path)) Then
                                     ek = dest_Path
                                     errPath = GetServerNameFromUNCPath(dest_Path)
@@ -178,8 +178,8 @@ Partial Public Class BuiltinReports
                     Next
                 Next
             ElseIf Me.IncludeSubFolder And chkSharePrmsion Then
-                GetSubFolderListPerm(str_RootPath, 0, arlist_Src)
-                GetSubFolderListPerm(str_DestPath, 0, arlist_Dest)
+                ProcessFoldersOnlyNLevels(str_RootPath, 0, arlist_Src)
+                ProcessFoldersOnlyNLevels(str_DestPath, 0, arlist_Dest)
                 For Each path As String In arlist_Src
                     For Each dest_Path As String In arlist_Dest
                         If Not Tboj4Z Is Nothing AndAlso (Not String.IsNullOrEmpty(Tboj4Z.Text.Trim())) Then
@@ -189,13 +189,13 @@ Partial Public Class BuiltinReports
                             If String.Equals(System.IO.Path.GetFileName(path), System.IO.Path.GetFileName(dest_Path), StringComparison.InvariantCultureIgnoreCase) Then
                                 spSource = path.Split("\"c)
                                 spDest = dest_Path.Split("\"c)
-                                WriteToCompareACLsReportResult(Uj1F8, System.IO.Path.GetFileName(path), "", False, False)
+                                ShowDetailedProgressTrack(Uj1F8, System.IO.Path.GetFileName(path), "", False, False)
                                 If Not (String.Equals(str_RootPath, path)) Then
                                     fPwFHZ = path
                                     errPath = GetServerNameFromUNCPath(path)
                                     Me.GetFoldersPermissionsForCompareACLs(errPath, path, sourcePath)
                                 End If
-                                WriteToCompareACLsReportResult(VaNfk, System.IO.Path.GetFileName(dest_Path), "", False, False)
+                                ShowDetailedProgressTrack(VaNfk, System.IO.Path.GetFileName(dest_Path), "", False, False)
                                 If Not (String.Equals(str_DestPath, dest_Path)) Then
                                     ek = dest_Path
                                     errPath = GetServerNameFromUNCPath(dest_Path)
@@ -206,8 +206,8 @@ Partial Public Class BuiltinReports
                     Next
                 Next
             ElseIf Me.IncludeSubFolder And chkReadOwnPermission Then
-                GetSubFolderListPerms(str_RootPath, 0, arlist_Src)
-                GetSubFolderListPerms(str_DestPath, 0, arlist_Dest)
+                ProcessFolderAfterNLevles(str_RootPath, 0, arlist_Src)
+                ProcessFolderAfterNLevles(str_DestPath, 0, arlist_Dest)
                 For Each path As String In arlist_Src
                     For Each dest_Path As String In arlist_Dest
                         If Not Tboj4Z Is Nothing AndAlso (Not String.IsNullOrEmpty(Tboj4Z.Text.Trim())) Then
@@ -217,13 +217,13 @@ Partial Public Class BuiltinReports
                             If String.Equals(System.IO.Path.GetFileName(path), System.IO.Path.GetFileName(dest_Path), StringComparison.InvariantCultureIgnoreCase) Then
                                 spSource = path.Split("\"c)
                                 spDest = dest_Path.Split("\"c)
-                                WriteToCompareACLsReportResult(Uj1F8, System.IO.Path.GetFileName(path), "", False, False)
+                                ShowDetailedProgressTrack(Uj1F8, System.IO.Path.GetFileName(path), "", False, False)
                                 If Not (String.Equals(str_RootPath, path)) Then
                                     fPwFHZ = path
                                     errPath = GetServerNameFromUNCPath(path)
                                     Me.GetFoldersPermissionsForCompareACLs(errPath, path, sourcePath)
                                 End If
-                                WriteToCompareACLsReportResult(VaNfk, System.IO.Path.GetFileName(dest_Path), "", False, False)
+                                ShowDetailedProgressTrack(VaNfk, System.IO.Path.GetFileName(dest_Path), "", False, False)
                                 If Not (String.Equals(str_DestPath, dest_Path)) Then
                                     ek = dest_Path
                                     errPath = GetServerNameFromUNCPath(dest_Path)
@@ -234,8 +234,8 @@ Partial Public Class BuiltinReports
                     Next
                 Next
             ElseIf Me.IncludeSubFolder And chkChangePermission Then
-                GetAllSubFolderList(str_RootPath, arlist_Src)
-                GetAllSubFolderList(str_DestPath, arlist_Dest)
+                ProcessFolderLeafNLevels(str_RootPath, arlist_Src)
+                ProcessFolderLeafNLevels(str_DestPath, arlist_Dest)
                 For Each path As String In arlist_Src
                     For Each dest_Path As String In arlist_Dest
                         If Not Tboj4Z Is Nothing AndAlso (Not String.IsNullOrEmpty(Tboj4Z.Text.Trim())) Then
@@ -243,13 +243,13 @@ Partial Public Class BuiltinReports
                             Return
                         Else
                             If String.Equals(System.IO.Path.GetFileName(path), System.IO.Path.GetFileName(dest_Path), StringComparison.InvariantCultureIgnoreCase) Then
-                                WriteToCompareACLsReportResult(Uj1F8, System.IO.Path.GetFileName(path), "", False, False)
+                                ShowDetailedProgressTrack(Uj1F8, System.IO.Path.GetFileName(path), "", False, False)
                                 If Not (String.Equals(str_RootPath, path)) Then
                                     fPwFHZ = path
                                     errPath = GetServerNameFromUNCPath(path)
                                     Me.GetFoldersPermissionsForCompareACLs(errPath, path, sourcePath)
                                 End If
-                                WriteToCompareACLsReportResult(VaNfk, System.IO.Path.GetFileName(dest_Path), "", False, False)
+                                ShowDetailedProgressTrack(VaNfk, System.IO.Path.GetFileName(dest_Path), "", False, False)
                                 If Not (String.Equals(str_DestPath, dest_Path)) Then
                                     ek = dest_Path
                                     errPath = GetServerNameFromUNCPath(dest_Path)
@@ -313,7 +313,7 @@ Partial Public Class BuiltinReports
             End If
             directorySecurity = System.IO.Directory.GetAccessControl(str_FolderPath)
             accessControlList = directorySecurity.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
-            ListDirectorySecurityInACLReportString(directorySecurity, str_ServerName, str_Permission)
+            GetFolderOwner(directorySecurity, str_ServerName, str_Permission)
 
             ' Progress is written before the exclusion check, so excluded folders still appear in
             ' the validator stream and status file.
@@ -321,8 +321,8 @@ Partial Public Class BuiltinReports
                 Me.ValidatorInfo.OpenStream.WriteLine(str_FolderPath)
                 Me.WriteToStatusFile(ValidatorInfo, str_FolderPath)
             End If
-            If Not IsExcludeChildObject(str_FolderPath) Then
-                If CheckFolderInMainTable(Me.MainTable, str_ServerName, str_ShareName, FD, str_FolderPath, str_Permission, False) Then
+            If Not IsAlreadyFoldersUpdated(str_FolderPath) Then
+                If StoreBasicCompareFolderProperties(Me.MainTable, str_ServerName, str_ShareName, FD, str_FolderPath, str_Permission, False) Then
                     ProcessAceListForCompareACLsShareFolders(str_ShareName, FD, mainStr, str_ServerName, str_Permission, rootPath)
                 End If
             End If
@@ -429,11 +429,11 @@ Partial Public Class BuiltinReports
             shareName = System.IO.Path.GetFileName(shareName)
 
             For Each ace In accessControlList
-                GetAccountName(ace.IdentityReference, str_ServerName, principalSid, "", "")
+                TranslateAccountSid(ace.IdentityReference, str_ServerName, principalSid, "", "")
                 ' This is reset for each rule because GetRights can set it. When it is set,
                 ' fullPerm holds "#"-separated names and each gets its own line.
                 inclInhtincs = False
-                comp = GetRights(ace.FileSystemRights, inclInhtincs, fullPerm)
+                comp = InterpretAccessMaskBasicRights(ace.FileSystemRights, inclInhtincs, fullPerm)
                 str_ApplyTo = GetApplyTo(ace.InheritanceFlags, ace.PropagationFlags, rootPath)
                 If ace.IsInherited = True Then
                     str_Grp = YES
@@ -475,7 +475,7 @@ Partial Public Class BuiltinReports
                     .SubItems.Add(str_ApplyTo)
                 End With
             Next
-            FinishFullItemsCount()
+            objShow_ACL_listView = ej : CompareFolderPermissions()
 
             ItemCount = ej.Items.Count
             If fPwFHZ = rootPath Then
@@ -495,7 +495,7 @@ Partial Public Class BuiltinReports
             ' This runs after every folder once both tables hold any rows, so the comparison
             ' repeats over the accumulated tables rather than running once at the end.
             If el.Rows.Count > 0 And q9GUcZ.Rows.Count > 0 Then
-                CompareDataTables(el, q9GUcZ)
+                ComparisonTable(el, q9GUcZ)
             End If
         Catch ex As Exception
             Me.WriteToLog(Err.Number, ex.Message, "Built-in Reports", "ProcessAceListForCompareACLsShareFolders")

@@ -56,10 +56,10 @@ Partial Public Class BuiltinReports
         FilterTHEN = String.Empty
         FilterELSE = String.Empty
         Try
-            ' Seq is a class-level counter kept across calls. It is bumped before any work, so its
+            ' intCompareCount is a class-level counter kept across calls. It is bumped before any work, so its
             ' parity alternates from call to call even when a call fails. The same value is passed
             ' to every InsertFileSecurity call of this run.
-            Seq = Seq + 1
+            intCompareCount = intCompareCount + 1
             'creating Finaltable Columns
             If FinalTable.Columns.Count = 0 Then
                 ' Rows are added by position everywhere below, so this order must stay. HostName
@@ -104,10 +104,10 @@ Partial Public Class BuiltinReports
                 AMResultTable.Columns.Add("SNo", GetType(Integer))
             End If
 
-            ' Odd Seq gives YES and even Seq gives NO: Seq 1, 3, 5 give YES and 2, 4, 6 give NO.
+            ' Odd intCompareCount gives YES and even intCompareCount gives NO: intCompareCount 1, 3, 5 give YES and 2, 4, 6 give NO.
             ' The value goes into ColorType of every row this call writes, so consecutive
             ' comparisons carry alternating flags.
-            If Seq Mod 2 = 0 Then
+            If intCompareCount Mod 2 = 0 Then
                 Flag = NO
             Else
                 Flag = YES
@@ -551,8 +551,8 @@ Partial Public Class BuiltinReports
                 ' CType to String throws InvalidCastException for a DBNull cell; the Catch then
                 ' logs it and the rest of both sides is not written. Source rows go in first,
                 ' sorted by UserName, then destination rows. All of them carry this call's
-                ' reportBaseId and Seq.
-                InsertFileSecurity(reportBaseId, CType(SortedResult(intVariable)(0), String), CType(SortedResult(intVariable)(1), String), CType(SortedResult(intVariable)(2), String), CType(SortedResult(intVariable)(3), String), CType(SortedResult(intVariable)(4), String), CType(SortedResult(intVariable)(5), String), CType(SortedResult(intVariable)(6), String), CType(SortedResult(intVariable)(7), String), CType(SortedResult(intVariable)(8), String), CType(SortedResult(intVariable)(9), String), CType(SortedResult(intVariable)(10), String), Seq, False)
+                ' strCompResultTableName and intCompareCount.
+                StoreComparisonFolderSecurity(strCompResultTableName, CType(SortedResult(intVariable)(0), String), CType(SortedResult(intVariable)(1), String), CType(SortedResult(intVariable)(2), String), CType(SortedResult(intVariable)(3), String), CType(SortedResult(intVariable)(4), String), CType(SortedResult(intVariable)(5), String), CType(SortedResult(intVariable)(6), String), CType(SortedResult(intVariable)(7), String), CType(SortedResult(intVariable)(8), String), CType(SortedResult(intVariable)(9), String), CType(SortedResult(intVariable)(10), String), intCompareCount, False)
 
             Next
 
@@ -561,7 +561,7 @@ Partial Public Class BuiltinReports
             Dim SortedResult1 As DataRow() = FinalTable1.Select("", "UserName ASC")
             Dim Results1 As DataTable = SortedResult1.CopyToDataTable()
             For intVariable As Integer = 0 To SortedResult1.Length - 1
-                InsertFileSecurity(reportBaseId, CType(SortedResult1(intVariable)(0), String), CType(SortedResult1(intVariable)(1), String), CType(SortedResult1(intVariable)(2), String), CType(SortedResult1(intVariable)(3), String), CType(SortedResult1(intVariable)(4), String), CType(SortedResult1(intVariable)(5), String), CType(SortedResult1(intVariable)(6), String), CType(SortedResult1(intVariable)(7), String), CType(SortedResult1(intVariable)(8), String), CType(SortedResult1(intVariable)(9), String), CType(SortedResult1(intVariable)(10), String), Seq, False)
+                StoreComparisonFolderSecurity(strCompResultTableName, CType(SortedResult1(intVariable)(0), String), CType(SortedResult1(intVariable)(1), String), CType(SortedResult1(intVariable)(2), String), CType(SortedResult1(intVariable)(3), String), CType(SortedResult1(intVariable)(4), String), CType(SortedResult1(intVariable)(5), String), CType(SortedResult1(intVariable)(6), String), CType(SortedResult1(intVariable)(7), String), CType(SortedResult1(intVariable)(8), String), CType(SortedResult1(intVariable)(9), String), CType(SortedResult1(intVariable)(10), String), intCompareCount, False)
 
             Next
 
@@ -577,8 +577,8 @@ Partial Public Class BuiltinReports
 
             ' Runs after success and after a logged failure alike, so the class-level comparison
             ' data is emptied whether or not the inserts completed.
-            ComparisonSourceData.Clear()
-            ComparisonDestinationData.Clear()
+            SourceTable.Clear()
+            DestinationTable.Clear()
             FinalTable.Clear()
             FinalTable1.Clear()
         End Try

@@ -1691,4 +1691,21 @@ Partial Public Class BuiltinReports
     Private intCompareCount As Integer
     Private dtTable_M As New DataTable
     Private dtTable_D As New DataTable
+    ''' <summary>The two-folder comparison's result layout (its rows' columns with the serial number).</summary>
+    Private AMResultTable As New DataTable
+    ''' <summary>The folders of the compare whose folder row is stored already.</summary>
+    Private lstComparedFolders As New HashSet(Of String)(StringComparer.InvariantCultureIgnoreCase)
+
+    ''' <summary>Whether the compare has stored strFolderPath's folder row already (a folder reached twice is compared once).</summary>
+    Private Function IsAlreadyFoldersUpdated(ByVal strFolderPath As String) As Boolean
+        Return Not lstComparedFolders.Add(strFolderPath)
+    End Function
+
+    ''' <summary>The compared root (source or target folder of the compare) that the folder being read (ep) lies under.</summary>
+    Private ReadOnly Property CurrentRootPath As String
+        Get
+            If Not String.IsNullOrEmpty(strTargetFolderPath) AndAlso ep.StartsWith(strTargetFolderPath, StringComparison.InvariantCultureIgnoreCase) AndAlso (String.IsNullOrEmpty(strSourceFolderPath) OrElse Not ep.StartsWith(strSourceFolderPath, StringComparison.InvariantCultureIgnoreCase) OrElse strTargetFolderPath.Length > strSourceFolderPath.Length) Then Return strTargetFolderPath
+            Return strSourceFolderPath
+        End Get
+    End Property
 End Class

@@ -61,7 +61,7 @@ Partial Public Class DataHandler
     End Property
 
     ''' <summary>The auditor's Access file of a module ("." is the current module).</summary>
-    Public Function DbName(ByVal AStr_Resource As String) As String
+    Public Function DbName(Optional ByVal AStr_Resource As String = ".") As String
         If AStr_Resource = "." Then AStr_Resource = GStr_Resource
         Select Case AStr_Resource
             Case "Filter", "CustomView", "CustomReport", "Favorites", "Schedule"
@@ -115,7 +115,7 @@ Partial Public Class DataHandler
     End Function
 
     ''' <summary>The SQL Server database holding every module's tables.</summary>
-    Public Function SingleSQLDbName(ByVal AStr_Resource As String) As String
+    Public Function SingleSQLDbName(Optional ByVal AStr_Resource As String = ".") As String
         SingleSQLDbName = String.Empty
         If AStr_Resource = "." Then AStr_Resource = GStr_Resource
         Select Case AStr_Resource

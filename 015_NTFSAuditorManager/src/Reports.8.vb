@@ -45,7 +45,7 @@ Partial Public Class Reports
         Search_All_Text = Nothing
         Gstr_FilterData = Nothing
 
-        With DH
+        With objDataHandler
             .GGrid.ColumnCount = 0
             Backend = .DbName("Enumerator")
 
@@ -73,7 +73,7 @@ Partial Public Class Reports
                                     ' The SQL Server status table name is bracketed and built
                                     ' from the tables prefix plus this session's timestamp, so
                                     ' only that timestamped status table is touched.
-                                    Call ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & DH.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "ReportName = " & Quotes(Report_Name))
+                                    Call ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "ReportName = " & Quotes(Report_Name))
                                 Next TableIndex
                             End If
                         Next xx
@@ -88,15 +88,15 @@ Partial Public Class Reports
                 ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called
                 ' whatever the backend. The inheritance and subfolder choices read here apply
                 ' to the whole report, not to one share.
-                Call GetIncludeExcludeCriteria(IIf(ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess, .DbName(), .SingleSQLDbName()), Report_Name, IsExcludeInheritance, IsIncludeSubFolder)
+                Call GetFolderOptionsForSharedFolder(IIf(ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess, .DbName(), .SingleSQLDbName()), Report_Name, IsExcludeInheritance, IsIncludeSubFolder)
                 For xx = 0 To UBound(Param)
                     If Trim(Param(xx)) <> "" Then
-                        Call FilterReportsCriteria(Param(xx), IIf(ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess, .DbName(), .SingleSQLDbName()), Report_Name, IsSubfolder, IncludeInheritance, IncludeDisabledObjects, IsEnumerateGroup, SubFolderLevel, SelectedFolder, SID)
+                        Call GetCompareFolderLevels(Param(xx), IIf(ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess, .DbName(), .SingleSQLDbName()), Report_Name, IsSubfolder, IncludeInheritance, IncludeDisabledObjects, IsEnumerateGroup, SubFolderLevel, SelectedFolder, SID)
                         ' Booleans concatenate as True or False. For example, share \\FS1\Data
                         ' with True, False, False, True, level 2 and folder Finance gives
                         ' "\\FS1\Data|True|False|False|True|2|Finance".
                         TrusteeName = Param(xx) & "|" & IsSubfolder & "|" & IncludeInheritance & "|" & IncludeDisabledObjects & "|" & IsEnumerateGroup & "|" & SubFolderLevel & "|" & SelectedFolder
-                        Call GetBuiltinReportStatus(TrusteeName, Report_Name, IIf(ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess, .DbName(), .SingleSQLDbName()), ReportStatus, DH.Gstr_TableTimeStamp)
+                        Call GetBuiltinReportStatus(TrusteeName, Report_Name, IIf(ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess, .DbName(), .SingleSQLDbName()), ReportStatus, objDataHandler.Gstr_TableTimeStamp)
                         ' EImpAll is declared once and never reset per share, so an answer
                         ' given for an earlier share still decides later shares whose status
                         ' is not "C". Until a prompt has been shown, it is DialogResult.None
@@ -156,13 +156,13 @@ Partial Public Class Reports
                 ' ReportTable(0) and ReportTable(1) are passed as the report tables, so Tables
                 ' needs at least two entries.
                 ReportTable = Tables.Clone
-                Call CreateTableStructure(Report_Name, tblCopy, IIf(ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess, .DbName(), .SingleSQLDbName()))
+                If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then .CheckDb(.GStr_Resource) Else .CheckSQLDBTables(.GStr_Resource)
                 oBuiltinReport = New BuiltinReports
                 oBuiltinReport.AppPath = GStr_AppPath
                 oBuiltinReport.ConnectionMGRObject = mObjConnection
-                oBuiltinReport.ErrorLogFileName = DH.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                oBuiltinReport.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                 oBuiltinReport.MainWindowHandle = PermissionsReportFolderNameWindowHandle
-                oBuiltinReport.TimeStampName = DH.Gstr_TableTimeStamp
+                oBuiltinReport.TimeStampName = objDataHandler.Gstr_TableTimeStamp
                 oBuiltinReport.ValidatorInfo = ValidatorInfo
                 ' Only the first accepted share's SubFolderLevel is set here. The per-share
                 ' levels travel in IsEnumerateMember.
@@ -230,7 +230,7 @@ Crowbar:
         Search_All_Text = Nothing
         Gstr_FilterData = Nothing
 
-        With DH
+        With objDataHandler
             .GGrid.ColumnCount = 0
             Backend = .DbName("Enumerator")
 
@@ -254,7 +254,7 @@ Crowbar:
                             If Trim(Param(xx)) <> "" Then
                                 For TableIndex = 0 To UBound(Tables)
                                     Call ZapSQLTable(Tables(TableIndex), ADConnectionManager.GetSQLDBName(), "")
-                                    Call ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & DH.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "ReportName = " & Quotes(Report_Name))
+                                    Call ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "ReportName = " & Quotes(Report_Name))
                                 Next TableIndex
                             End If
                         Next xx
@@ -266,14 +266,14 @@ Crowbar:
             TableCreate = 0
             yy = 0
             If Not IsNothing(Param) And IsArray(Param) Then
-                Call GetIncludeExcludeCriteria(IIf(ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess, .DbName(), .SingleSQLDbName()), Report_Name, IsExcludeInheritance, IsIncludeSubFolder)
+                Call GetFolderOptionsForSharedFolder(IIf(ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess, .DbName(), .SingleSQLDbName()), Report_Name, IsExcludeInheritance, IsIncludeSubFolder)
                 For xx = 0 To UBound(Param)
                     If Trim(Param(xx)) <> "" Then
-                        Call FilterReportsCriteria(Param(xx), IIf(ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess, .DbName(), .SingleSQLDbName()), Report_Name, IsSubfolder, IncludeInheritance, IncludeDisabledObjects, IsEnumerateGroup, SubFolderLevel, SelectedFolder, SID)
+                        Call GetCompareFolderLevels(Param(xx), IIf(ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess, .DbName(), .SingleSQLDbName()), Report_Name, IsSubfolder, IncludeInheritance, IncludeDisabledObjects, IsEnumerateGroup, SubFolderLevel, SelectedFolder, SID)
                         ' The status is looked up by the share joined with every filter value,
                         ' so changing any filter gives a different key.
                         TrusteeName = Param(xx) & "|" & IsSubfolder & "|" & IncludeInheritance & "|" & IncludeDisabledObjects & "|" & IsEnumerateGroup & "|" & SubFolderLevel & "|" & SelectedFolder
-                        Call GetBuiltinReportStatus(TrusteeName, Report_Name, IIf(ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess, .DbName(), .SingleSQLDbName()), ReportStatus, DH.Gstr_TableTimeStamp)
+                        Call GetBuiltinReportStatus(TrusteeName, Report_Name, IIf(ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess, .DbName(), .SingleSQLDbName()), ReportStatus, objDataHandler.Gstr_TableTimeStamp)
                         ' EImpAll carries over between shares. A single answer can decide
                         ' shares that were never prompted.
                         If ReportStatus = "C" Then
@@ -328,13 +328,13 @@ Crowbar:
                 ' The first two table names become the report's source tables, so Tables needs
                 ' at least two entries.
                 ReportTable = Tables.Clone
-                Call CreateTableStructure(Report_Name, tblCopy, IIf(ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess, .DbName(), .SingleSQLDbName()))
+                If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then .CheckDb(.GStr_Resource) Else .CheckSQLDBTables(.GStr_Resource)
                 oBuiltinReport = New BuiltinReports
                 oBuiltinReport.AppPath = GStr_AppPath
                 oBuiltinReport.ConnectionMGRObject = mObjConnection
-                oBuiltinReport.ErrorLogFileName = DH.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+                oBuiltinReport.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                 oBuiltinReport.MainWindowHandle = PermissionsReportFolderNameWindowHandle
-                oBuiltinReport.TimeStampName = DH.Gstr_TableTimeStamp
+                oBuiltinReport.TimeStampName = objDataHandler.Gstr_TableTimeStamp
                 oBuiltinReport.ValidatorInfo = ValidatorInfo
                 ' Only the first accepted share's SubFolderLevel reaches this property.
                 oBuiltinReport.Subfolderlevel = IsEnumerateMember(0).ToString

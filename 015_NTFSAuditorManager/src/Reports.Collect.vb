@@ -3,7 +3,8 @@ Partial Public Class Reports
     ''' <summary>
     ''' The report windows' single entry (the manager's twin Reports.Collect takes the same
     ''' arguments): the security-vulnerability reports (231-240) go to
-    ''' VulnerabilitiesSharedFolderPermissions, the other folder permission and search reports (2xx)
+    ''' VulnerabilitiesSharedFolderPermissions, the compare reports (257 two folders, 258 against an
+    ''' exported report file, varReserved) to Reports.8's compare-ACL collectors, the other folder permission and search reports (2xx)
     ''' to CollectAsync, whose end is waited for while the window keeps painting, and the rest
     ''' (domains, users and groups, shares and resources) to CollectBuiltinReports.
     ''' </summary>
@@ -12,6 +13,10 @@ Partial Public Class Reports
         Dim objCollection As System.Threading.Tasks.Task
         If intReport >= 231 And intReport <= 240 Then
             VulnerabilitiesSharedFolderPermissions(strReportID, WndHandle, ABForced, varSharedFolders, collectionstatus)
+        ElseIf intReport = 257 Then
+            GetShareFoldersPermissionsForCompareACLsReport(strReportID, WndHandle, ABForced, ObjectTypeEnum.ObjectTypeFolders, varSharedFolders)
+        ElseIf intReport = 258 Then
+            GetSharePermissionsForCompareACLsExportReport(strReportID, WndHandle, ABForced, ObjectTypeEnum.ObjectTypeFolders, varSharedFolders, varReserved)
         ElseIf intReport > 200 And intReport < 300 Then
             objCollection = CollectAsync(strReportID, WndHandle, ABForced, varSharedFolders, False, IsPowerSearch)
             Do Until objCollection.IsCompleted
