@@ -595,6 +595,8 @@ Partial Public Class BuiltinReports
     Public WriteOnly Property ErrorLogFileName() As String
         Set(ByVal Value As String)
             Me.mstrErrorLogFileName = Value
+            ' The log's folder is the data folder CurrentPath names the log and the report databases in.
+            Me.LogDirectory = Value.Substring(0, Value.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1)
         End Set
     End Property
 
