@@ -120,6 +120,46 @@ Public Class AuditorTests
         Assert.Equal("This folder and subfolders", objReports.GetApplyTo(1, 1, strFolder))
     End Sub
 
+    Private Shared Function CompareRows(ParamArray arrRows As String()()) As DataTable
+        Dim dtRows As New DataTable
+        For Each strColumn As String In {"Folder Path", "Sub-Folders", "User Name", "Access Type", "Inherited", "Permissions", "Apply To"}
+            dtRows.Columns.Add(strColumn, GetType(String))
+        Next
+        For Each arrRow As String() In arrRows
+            dtRows.Rows.Add(arrRow)
+        Next
+        Return dtRows
+    End Function
+
+    <Fact>
+    Public Sub CompareWithAnExportedReportMarksWhatChanged()
+        NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess
+        Dim objData As New DataHandler()
+        objData.GStr_Path = NewDataFolder()
+        objData.CheckDb("Comparison")
+        Dim objReports As New NTFSAuditorDataCom.BuiltinReports()
+        objReports.ErrorLogFileName = objData.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+        objReports.DatabaseName = "NTFSSACR.ark"
+        Dim enFlags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        GetType(NTFSAuditorDataCom.BuiltinReports).GetField("MtFKiZ", enFlags).SetValue(objReports, "[tblCompareExportFile-FolderSecurity]")
+
+        Dim dtNow As DataTable = CompareRows({"\\SRV\data", "hr", "Everyone", "Allow", "No", "Read", "This folder only"}, {"\\SRV\data", "hr", "Admins", "Allow", "No", "Full Control", "This folder only"})
+        Dim dtExported As DataTable = CompareRows({"\\SRV\data", "hr", "Everyone", "Allow", "No", "Modify", "This folder only"})
+        GetType(NTFSAuditorDataCom.BuiltinReports).GetMethod("CompareExportAndSharedFolderDataTables", enFlags).Invoke(objReports, New Object() {dtNow, dtExported})
+
+        Dim objConnection As Object = CreateObject("ADODB.Connection")
+        objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objData.DbName("Comparison"))
+        Dim lstRows As New List(Of String)
+        Dim objRecords As Object = objConnection.Execute("Select [Folder Path], [User Name], [Change Type] from [tblCompareExportFile-FolderSecurity] order by [Folder Path], [User Name]")
+        Do Until objRecords.EOF
+            lstRows.Add(objRecords.Fields(0).Value & "|" & objRecords.Fields(1).Value & "|" & objRecords.Fields(2).Value)
+            objRecords.MoveNext()
+        Loop
+        objConnection.Close()
+
+        Assert.Equal(New List(Of String) From {"\\SRV\data(B)|Admins|", "\\SRV\data(B)|Everyone|Modified [Permissions]", "\\SRV\data(C)|Everyone|Modified [Permissions]"}, lstRows)
+    End Sub
+
     <Fact>
     Public Sub GridHeaderShowsOnlyTheChosenCriteriaColumns()
         NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess
