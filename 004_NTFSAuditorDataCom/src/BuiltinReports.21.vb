@@ -71,10 +71,10 @@ Partial Public Class BuiltinReports
                 strStatus = RemoveDuplicatePermissions(strStatus)
                 ' The order matters. Explicit allow and deny are merged first, then appended to
                 ' the $AllowNI list, and that result is merged against the $DenyNI list.
-                Call CombinePermissions(strAllowPermission, strDenyPermission, strEffectivePerm)
+                Call ComputeEffectivePermissions(strAllowPermission, strDenyPermission, strEffectivePerm)
                 strInheritedStatus = strInheritedStatus & strEffectivePerm
 
-                Call CombinePermissions(strInheritedStatus, strStatus, strCombineAce)
+                Call ComputeEffectivePermissions(strInheritedStatus, strStatus, strCombineAce)
                 strCombineAce = RemoveDuplicatePermissions(strCombineAce)
                 strEffectivePerm = ""
                 strEffectivePerm = strEffectivePerm & strCombineAce
@@ -88,7 +88,7 @@ Partial Public Class BuiltinReports
                 Dim strSIDType As String = String.Empty
                 Dim strSIDDomain As String = String.Empty
 
-                GetServerNameForServerSID(sid, AssignedServerName, strSIDName, strSIDType, strSIDDomain)
+                TranslateAccountSid(sid, AssignedServerName, strSIDName, strSIDType, strSIDDomain)
 
                 If (strSIDType = "User") Then
 
@@ -125,7 +125,7 @@ Partial Public Class BuiltinReports
                         ' Discovery and insertion run under the lock. The ContainsKey check covers
                         ' another thread having cached the same domain while this one waited.
                         SyncLock serverDCInfo
-                            GetValidDomainControllerForAceListForRemoteServer(strDomainName, obj, strDomainControllerName, strDomainUsername, strDomainPassword, blnIsHasRights)
+                            GetDomainControllerInfo(strDomainName, obj, strDomainControllerName, strDomainUsername, strDomainPassword, blnIsHasRights)
                             ' Nothing is cached on failure, so the next account in the same domain
                             ' tries discovery again. objDomainController stays Nothing for the
                             ' checks below.
@@ -165,7 +165,7 @@ Partial Public Class BuiltinReports
                 If (strSIDType = "User") Then
                     If (Not String.IsNullOrEmpty(strDomainName) AndAlso Not String.IsNullOrEmpty(strDomainControllerName)) Then
 
-                        GetUserStatus(strSIDName, strUserStatus, strSIDDomain, strDomainControllerName, strDomainUsername, strDomainPassword, blnIsHasRights)
+                        GetUserADsPath(strSIDName, strUserStatus, strSIDDomain, strDomainControllerName, strDomainUsername, strDomainPassword, blnIsHasRights)
 
                         If Not String.IsNullOrEmpty(strUserStatus) Then
                             ' This tests the class-level blnHasRights, not the local
@@ -212,12 +212,12 @@ Partial Public Class BuiltinReports
                 End If
 
                 'Add PermissionEntry
-                If (IsEffectivePermissionSame(strValu)) Then
+                If (IsArrayEmpty(strValu)) Then
                 End If
                 If IsFullControl(strValu) Then
-                    StoreSpecificEffectivePermissionObjectDetail(strReportName, AssignedServerName, strShareName, strFolderName, strFolderPath, strSIDName, "Full control", "", "", strInheritancePermission, "", "", "", False, "", strStatusDesc)
+                    WriteEffectivePermissionsAccess(strReportName, AssignedServerName, strShareName, strFolderName, strFolderPath, strSIDName, "Full control", "", "", strInheritancePermission, "", "", "", False, "", strStatusDesc)
                 Else
-                    StoreSpecificEffectivePermissionObjectDetail(strReportName, AssignedServerName, strShareName, strFolderName, strFolderPath, strSIDName, strauthAccs.ToString, "", "", strInheritancePermission, "", "", "", False, "", strStatusDesc)
+                    WriteEffectivePermissionsAccess(strReportName, AssignedServerName, strShareName, strFolderName, strFolderPath, strSIDName, strauthAccs.ToString, "", "", strInheritancePermission, "", "", "", False, "", strStatusDesc)
                 End If
 
             End If
@@ -273,10 +273,10 @@ Partial Public Class BuiltinReports
                 strDenyPermission = RemoveDuplicatePermissions(strDenyPermission)
                 strInheritedPermission = RemoveDuplicatePermissions(strInheritedPermission)
                 strUserStatus = RemoveDuplicatePermissions(strUserStatus)
-                Call CombinePermissions(strAllowPermission, strDenyPermission, strEffectivePerm)
+                Call ComputeEffectivePermissions(strAllowPermission, strDenyPermission, strEffectivePerm)
                 strInheritedPermission = strInheritedPermission & strEffectivePerm
 
-                Call CombinePermissions(strInheritedPermission, strUserStatus, strCombineAce)
+                Call ComputeEffectivePermissions(strInheritedPermission, strUserStatus, strCombineAce)
                 strCombineAce = RemoveDuplicatePermissions(strCombineAce)
                 strEffectivePerm = ""
                 strEffectivePerm = strEffectivePerm & strCombineAce
@@ -290,7 +290,7 @@ Partial Public Class BuiltinReports
                 strSIDType = String.Empty
                 strSIDDomain = String.Empty
 
-                GetServerNameForServerSID(sid, assignedServer, strSIDName, strSIDType, strSIDDomain)
+                TranslateAccountSid(sid, assignedServer, strSIDName, strSIDType, strSIDDomain)
                 ' Cleared per account so that no domain controller names carry over between
                 ' accounts.
                 strAllDomainControllerName.Clear()
@@ -331,7 +331,7 @@ Partial Public Class BuiltinReports
                         ' avoids a duplicate-key exception when another thread added the domain
                         ' first.
                         SyncLock serverDCInfo
-                            GetValidDomainControllerForAceListForRemoteServer(strDomainName, objt, strDomainControllerName, strDomainUsername, strDomainPassword, blnIsHasRight)
+                            GetDomainControllerInfo(strDomainName, objt, strDomainControllerName, strDomainUsername, strDomainPassword, blnIsHasRight)
                             If (strDomainControllerName = String.Empty) Then
                                 WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "ProcessUserAndGroupsFromAceList")
                             Else
@@ -375,7 +375,7 @@ Partial Public Class BuiltinReports
                     Next
                 End If
 
-                If (IsEffectivePermissionSame(strAuthorizedAccounts)) Then
+                If (IsArrayEmpty(strAuthorizedAccounts)) Then
                 End If
 
                 If (IsFullControl(strAuthorizedAccounts)) Then
@@ -395,7 +395,7 @@ Partial Public Class BuiltinReports
                         lstMemberInfo.Add(objPermissionEntry)
                     Else
                         ' For directly stored entries, the SID type goes into the status column.
-                        StoreSpecificEffectivePermissionObjectDetail(strReportName, assignedServer, strShareName, strFolderName, strFolderPath, strSIDName, "Full control", "", "", "Explicitly assigned group", "", "", "", False, "", strSIDType)
+                        WriteEffectivePermissionsAccess(strReportName, assignedServer, strShareName, strFolderName, strFolderPath, strSIDName, "Full control", "", "", "Explicitly assigned group", "", "", "", False, "", strSIDType)
                     End If
                 Else
                     ' Same routing as the full-control branch, but it carries the line-per-right
@@ -413,7 +413,7 @@ Partial Public Class BuiltinReports
                                          }
                         lstMemberInfo.Add(objPermissionEntry)
                     Else
-                        StoreSpecificEffectivePermissionObjectDetail(strReportName, assignedServer, strShareName, strFolderName, strFolderPath, strSIDName, strauthAccs.ToString, "", "", "Explicitly assigned group", "", "", "", False, "", strSIDType)
+                        WriteEffectivePermissionsAccess(strReportName, assignedServer, strShareName, strFolderName, strFolderPath, strSIDName, strauthAccs.ToString, "", "", "Explicitly assigned group", "", "", "", False, "", strSIDType)
                     End If
                 End If
             Next
@@ -447,7 +447,7 @@ Partial Public Class BuiltinReports
                         For Each strGroupSid In dctInh.Keys
                             strGroupName = String.Empty
                             ' Group membership is only checked for accounts present in dctRec.
-                            If dctRec.ContainsKey(stKey) AndAlso IsMemberOfGroup(stKey, strGroupSid, strGroupName) Then
+                            If dctRec.ContainsKey(stKey) AndAlso IsUserMemberOfGroup(stKey, strGroupSid, Nothing, strGroupName) Then
                                 lstGroupNames.Add(strGroupName)
                                 MergeGroupPermissionToUser(strGroupSid, stKey, dctInhNI, dctAccNI)
                             End If
@@ -505,8 +505,8 @@ Partial Public Class BuiltinReports
             End If
             ' Group and well-known rows are stored once after the account loop. This also happens
             ' when dctAcc is empty.
-            StoreGroupPermissions(dctInhNI, dctInh, strShareName, strFolderName, strFolderPath, dctRec)
-            StoreGroupPermissions(dctNTDrive, dctDataRule, strShareName, strFolderName, strFolderPath, dctRec)
+            StoreSpecificEffectivePermission_File(dctInhNI, dctInh, strShareName, strFolderName, strFolderPath)
+            StoreSpecificEffectivePermission_File(dctNTDrive, dctDataRule, strShareName, strFolderName, strFolderPath)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetUsersSpecificEffectivePermissionFromDictionary_File")
         Finally
@@ -571,9 +571,9 @@ Partial Public Class BuiltinReports
             strDeny = RemoveDuplicatePermissions(strDeny)
             strInheNI = RemoveDuplicatePermissions(strInheNI)
             strInhNI = RemoveDuplicatePermissions(strInhNI)
-            Call CombinePermissions(strAllow, strDeny, strInhe)
+            Call ComputeEffectivePermissions(strAllow, strDeny, strInhe)
             strInheNI = strInheNI & strInhe
-            Call CombinePermissions(strInheNI, strInhNI, strCombineValue)
+            Call ComputeEffectivePermissions(strInheNI, strInhNI, strCombineValue)
             strCombineValue = RemoveDuplicatePermissions(strCombineValue)
             strInhe = ""
             strInhe = strInhe & strCombineValue
@@ -586,7 +586,7 @@ Partial Public Class BuiltinReports
             strSIDDomain = String.Empty
             ' The domain output is not kept here, so the domain-based fallback used elsewhere does
             ' not apply.
-            GetServerNameForServerSID(secid, AssignedServerName, strSIDOrName, strSIDType, "")
+            TranslateAccountSid(secid, AssignedServerName, strSIDOrName, strSIDType, "")
 
             'Check to see if Aces has Administrator account
             If (strSIDType = "User") Then
@@ -628,7 +628,7 @@ Partial Public Class BuiltinReports
                         strPassword = DomainCDs.Password
                         blnHasRights = DomainCDs.IsHasRights
                     Else
-                        AssignedDomainController = GetDomainControllerForServerRemoteServer(Server, obj, Nothing, blnIsLocal, objEntry, blnIsRemote, objSearcher, objResult)
+                        AssignedDomainController = GetDomainController(Server, obj, Nothing, blnIsLocal, objEntry, blnIsRemote, objSearcher, objResult)
                         If (AssignedDomainController = String.Empty) Then
                             WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "StoreEffectivePermissionForUser")
                         Else
@@ -644,7 +644,7 @@ Partial Public Class BuiltinReports
                 ' Status is looked up whenever a domain controller name is set, including one left
                 ' over from an earlier call.
                 If Not String.IsNullOrEmpty(AssignedDomainController) Then
-                    GetUserStatus(strSIDOrName, strstatus)
+                    GetUserADsPath(strSIDOrName, strstatus)
 
                     If Not String.IsNullOrEmpty(strstatus) Then
 
@@ -684,13 +684,13 @@ Partial Public Class BuiltinReports
                 Next
             End If
             'Add PermissionEntry
-            If (IsEffectivePermissionSame(strAuthAccounts)) Then
+            If (IsArrayEmpty(strAuthAccounts)) Then
             End If
             ' Full control is written as a single phrase rather than a list of rights.
             If IsFullControl(strAuthAccounts) Then
-                StoreSpecificEffectivePermissionObjectDetail_File(strReportName, AssignedServerName, strShareName, strFolderName, strFolderPath, strSIDOrName, "Full control", "", "", strInheritancePermission, "", "", "", False, strStatusDesc)
+                StoreEffectivePermissionForUserOLEDB(strReportName, AssignedServerName, strShareName, strFolderName, strFolderPath, strSIDOrName, "Full control", "", "", strInheritancePermission, "", "", "", False, strStatusDesc)
             Else
-                StoreSpecificEffectivePermissionObjectDetail_File(strReportName, AssignedServerName, strShareName, strFolderName, strFolderPath, strSIDOrName, strauthAccs.ToString, "", "", strInheritancePermission, "", "", "", False, strStatusDesc)
+                StoreEffectivePermissionForUserOLEDB(strReportName, AssignedServerName, strShareName, strFolderName, strFolderPath, strSIDOrName, strauthAccs.ToString, "", "", strInheritancePermission, "", "", "", False, strStatusDesc)
             End If
 
         Catch ex As Exception

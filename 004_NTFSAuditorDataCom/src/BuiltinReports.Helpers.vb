@@ -1486,12 +1486,6 @@ Partial Public Class BuiltinReports
         Return dictRelations
     End Function
 
-    ''' <summary>
-    ''' The account the deny-access report reaches the domain controller (strDomainController) with.
-    ''' BuiltinReports.21.vb declares it too; it is not in the build yet, and when it comes in this goes.
-    ''' </summary>
-    Private strUserName As String
-
     ''' <summary>Whether the account strUserSid belongs to the group strGroupSid; strGroupName gets the group's name.</summary>
     Private Function GetResourceNameFromSid(ByVal strUserSid As String, ByVal strGroupSid As String, ByRef strGroupName As String) As Boolean
         Return IsUserMemberOfGroup(strUserSid, strGroupSid, Nothing, strGroupName)
