@@ -77,7 +77,7 @@ Partial Public Class BuiltinReports
                 strEffectivePermission = String.Empty
 
                 ' On a missing key, TryGetValue sets the variable to Nothing, and that Nothing is
-                ' what gets passed to ProcessPermissionString.
+                ' what gets passed to RemoveDuplicatePermissions.
                 htUserPermissions.TryGetValue(SidName & ALLOW, strEnviUser)
                 htUserPermissions.TryGetValue(SidName & DENY, strAce)
 
@@ -87,27 +87,27 @@ Partial Public Class BuiltinReports
                 htUserPermissions.TryGetValue(SidName & "$AllowNI", strNotInheritedUsers)
                 htUserPermissions.TryGetValue(SidName & "$DenyNI", strNotInheritedGroups)
 
-                strEnviUser = ProcessPermissionString(strEnviUser)
-                strAce = ProcessPermissionString(strAce)
-                strNotInheritedUsers = ProcessPermissionString(strNotInheritedUsers)
-                strNotInheritedGroups = ProcessPermissionString(strNotInheritedGroups)
+                strEnviUser = RemoveDuplicatePermissions(strEnviUser)
+                strAce = RemoveDuplicatePermissions(strAce)
+                strNotInheritedUsers = RemoveDuplicatePermissions(strNotInheritedUsers)
+                strNotInheritedGroups = RemoveDuplicatePermissions(strNotInheritedGroups)
 
 
                 ' Inherited allow and deny are resolved first. The result is appended to the
                 ' not-inherited allow list, and only then is the not-inherited deny list applied.
                 ' So a not-inherited deny acts on both lists, while an inherited deny never sees
                 ' the not-inherited allows.
-                GetUserSpecificEffectivePermission(strEnviUser, strAce, strEffectivePermission)
+                ComputeEffectivePermissions(strEnviUser, strAce, strEffectivePermission)
 
                 strNotInheritedUsers = strNotInheritedUsers + strEffectivePermission
 
-                GetUserSpecificEffectivePermission(strNotInheritedUsers, strNotInheritedGroups, strDACLPer)
+                ComputeEffectivePermissions(strNotInheritedUsers, strNotInheritedGroups, strDACLPer)
 
-                strDACLPer = ProcessPermissionString(strDACLPer)
+                strDACLPer = RemoveDuplicatePermissions(strDACLPer)
 
                 strEffPermission = ""
                 strEffPermission = strEffPermission + strDACLPer
-                strEffPermission = ProcessPermissionString(strEffPermission)
+                strEffPermission = RemoveDuplicatePermissions(strEffPermission)
                 ' A key that is not a valid SID string makes this constructor throw. The Catch
                 ' below then ends the loop for all remaining SIDs and skips the SQLite bulk insert
                 ' of rows already collected.
@@ -116,7 +116,7 @@ Partial Public Class BuiltinReports
                 Dim strAccountName As String = String.Empty
                 Dim strCreatedObject As New System.Text.StringBuilder()
                 Dim strAccountDomainName As String = String.Empty
-                GetMemberInfo(objSID, AssignedServerName, strAccountName, strTypeofAccount, strAccountDomainName)
+                TranslateAccountSid(objSID, AssignedServerName, strAccountName, strTypeofAccount, strAccountDomainName)
                 Dim strExpDisabled As String = [String].Empty
                 Dim strLastModifiedDate As [String] = [String].Empty
                 Dim strLastAccessDate As [String] = [String].Empty
@@ -128,7 +128,7 @@ Partial Public Class BuiltinReports
                 Dim splitString As [String]() = Split(strEffPermission, "#", -1, CompareMethod.Binary)
                 ' When full control is found, no per-right list is built. The row carries "Full
                 ' control" instead.
-                If Not CheckFullControl(splitString) Then
+                If Not IsFullControl(splitString) Then
                     For incr As Integer = 0 To splitString.Length - 1 Step 1
                         If Not String.IsNullOrEmpty(splitString(incr)) Then
                             If Not String.IsNullOrEmpty(strCreatedObject.ToString()) Then
@@ -147,7 +147,7 @@ Partial Public Class BuiltinReports
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ' This check is not exclusive with the full-control check below. For an
                     ' account that passes it, one of the two blocks below still runs as well.
-                    If CheckNullOrEmptyArray(splitString) Then
+                    If IsArrayEmpty(splitString) Then
                         ' When IncludeMember is set, groups and aliases are queued in
                         ' SIDGroupMemberInfoList to be expanded later instead of being saved now.
                         ' strSidValue receives the resolved account name, not the SID string.
@@ -163,10 +163,10 @@ Partial Public Class BuiltinReports
                                     .strPermission = ""
                                     })
                         Else
-                            SaveReportInfoInSQL(SavedFileName, strServerName, strShareName, strFolderName, strFolderPath, strAccountName, "", "", "", "Explicitly assigned group", strExpDisabled, strLastModifiedDate, strLastAccessDate, False, strTypeofAccount)
+                            StoreEffectivePermissionForUserOLEDB(SavedFileName, strServerName, strShareName, strFolderName, strFolderPath, strAccountName, "", "", "", "Explicitly assigned group", strExpDisabled, strLastModifiedDate, strLastAccessDate, False, strTypeofAccount)
                         End If
                     End If
-                    If CheckFullControl(splitString) Then
+                    If IsFullControl(splitString) Then
                         If Me.IncludeMember And (strTypeofAccount = "Group" Or strTypeofAccount = "Alias") Then
                             SIDGroupMemberInfoList.Add(New GroupMemeberInfo() With {
                                     .ServerName = strServerName,
@@ -179,7 +179,7 @@ Partial Public Class BuiltinReports
                                     .strPermission = "Full control"
                                     })
                         Else
-                            SaveReportInfoInSQL(SavedFileName, strServerName, strShareName, strFolderName, strFolderPath, strAccountName, "Full control", "", "", "Explicitly assigned group", strExpDisabled, strLastModifiedDate, strLastAccessDate, False, strTypeofAccount)
+                            StoreEffectivePermissionForUserOLEDB(SavedFileName, strServerName, strShareName, strFolderName, strFolderPath, strAccountName, "Full control", "", "", "Explicitly assigned group", strExpDisabled, strLastModifiedDate, strLastAccessDate, False, strTypeofAccount)
                         End If
                     Else
                         If Me.IncludeMember And (strTypeofAccount = "Group" Or strTypeofAccount = "Alias") Then
@@ -194,12 +194,12 @@ Partial Public Class BuiltinReports
                                     .strPermission = strCreatedObject.ToString()
                                     })
                         Else
-                            SaveReportInfoInSQL(SavedFileName, strServerName, strShareName, strFolderName, strFolderPath, strAccountName, strCreatedObject.ToString(), "", "", "Explicitly assigned group", strExpDisabled, strLastModifiedDate, strLastAccessDate, False, strTypeofAccount)
+                            StoreEffectivePermissionForUserOLEDB(SavedFileName, strServerName, strShareName, strFolderName, strFolderPath, strAccountName, strCreatedObject.ToString(), "", "", "Explicitly assigned group", strExpDisabled, strLastModifiedDate, strLastAccessDate, False, strTypeofAccount)
                         End If
                     End If
-                ElseIf ADConnectionManager.BackEndDatabase = BackEndDBType.SQLLite Then
+                ElseIf ADConnectionManager.BackEndDatabase = NTFSAuditor_BackEnd_Type.Sqlite Then
 
-                    If CheckNullOrEmptyArray(splitString) Then
+                    If IsArrayEmpty(splitString) Then
                         If Me.IncludeMember And (strTypeofAccount = "Group" Or strTypeofAccount = "Alias") Then
                             SIDGroupMemberInfoList.Add(New GroupMemeberInfo() With {
                                         .ServerName = strServerName,
@@ -212,13 +212,13 @@ Partial Public Class BuiltinReports
                                         .strPermission = ""
                                         })
                         Else
-                            ' The argument order differs from SaveReportInfoInSQL: here the
+                            ' The argument order differs from StoreEffectivePermissionForUserOLEDB: here the
                             ' account type comes before the access type. The row is only added to
                             ' lstDACLStatement, not written yet.
-                            PopulateDataInReportsForSQLite(SavedFileName, strServerName, strShareName, strFolderName, strFolderPath, strAccountName, "", "", "", strTypeofAccount, "Explicitly assigned group", strExpDisabled, strLastModifiedDate, strLastAccessDate, lstDACLStatement)
+                            StoreEffectivePermissionForUser(SavedFileName, strServerName, strShareName, strFolderName, strFolderPath, strAccountName, "", "", "", strTypeofAccount, "Explicitly assigned group", strExpDisabled, strLastModifiedDate, strLastAccessDate, lstDACLStatement)
                         End If
                     End If
-                    If CheckFullControl(splitString) Then
+                    If IsFullControl(splitString) Then
                         If Me.IncludeMember And (strTypeofAccount = "Group" Or strTypeofAccount = "Alias") Then
                             SIDGroupMemberInfoList.Add(New GroupMemeberInfo() With {
                                         .ServerName = strServerName,
@@ -231,7 +231,7 @@ Partial Public Class BuiltinReports
                                         .strPermission = "Full control"
                                         })
                         Else
-                            PopulateDataInReportsForSQLite(SavedFileName, strServerName, strShareName, strFolderName, strFolderPath, strAccountName, "Full control", "", "", strTypeofAccount, "Explicitly assigned group", strExpDisabled, strLastModifiedDate, strLastAccessDate, lstDACLStatement)
+                            StoreEffectivePermissionForUser(SavedFileName, strServerName, strShareName, strFolderName, strFolderPath, strAccountName, "Full control", "", "", strTypeofAccount, "Explicitly assigned group", strExpDisabled, strLastModifiedDate, strLastAccessDate, lstDACLStatement)
                         End If
                     Else
                         If Me.IncludeMember And (strTypeofAccount = "Group" Or strTypeofAccount = "Alias") Then
@@ -246,7 +246,7 @@ Partial Public Class BuiltinReports
                                         .strPermission = strCreatedObject.ToString()
                                         })
                         Else
-                            PopulateDataInReportsForSQLite(SavedFileName, strServerName, strShareName, strFolderName, strFolderPath, strAccountName, strCreatedObject.ToString(), "", "", strTypeofAccount, "Explicitly assigned group", strExpDisabled, strLastModifiedDate, strLastAccessDate, lstDACLStatement)
+                            StoreEffectivePermissionForUser(SavedFileName, strServerName, strShareName, strFolderName, strFolderPath, strAccountName, strCreatedObject.ToString(), "", "", strTypeofAccount, "Explicitly assigned group", strExpDisabled, strLastModifiedDate, strLastAccessDate, lstDACLStatement)
                         End If
                     End If
                 End If
@@ -254,14 +254,14 @@ Partial Public Class BuiltinReports
 
             ' If the database is SQlite inserting datatable data into database
             ' Empty the datatable after insering into database.
-            If ADConnectionManager.BackEndDatabase = BackEndDBType.SQLLite Then
+            If ADConnectionManager.BackEndDatabase = NTFSAuditor_BackEnd_Type.Sqlite Then
                 Dim projectedToStr As String = String.Empty
                 ' All SQLite rows from the loop go to the database in one call, joined with ";".
                 ' Nothing is sent when no row was collected.
                 If lstDACLStatement.Count > 0 Then
                     projectedToStr = String.Join(";", lstDACLStatement.ToArray())
 
-                    InsertBulkDataIntoBuiltinReports(SavedFileName, projectedToStr)
+                    StoreFolderSecurity(SavedFileName, projectedToStr)
                 End If
 
             End If
@@ -323,25 +323,25 @@ Partial Public Class BuiltinReports
             htUserPermissions.TryGetValue(strUserSid + "$AllowNI", strNotInheritedUsers)
             htUserPermissions.TryGetValue(strUserSid + "$DenyNI", strNotInheritedGroups)
 
-            strEnviUser = ProcessPermissionString(strEnviUser)
-            strAce = ProcessPermissionString(strAce)
-            strNotInheritedUsers = ProcessPermissionString(strNotInheritedUsers)
-            strNotInheritedGroups = ProcessPermissionString(strNotInheritedGroups)
+            strEnviUser = RemoveDuplicatePermissions(strEnviUser)
+            strAce = RemoveDuplicatePermissions(strAce)
+            strNotInheritedUsers = RemoveDuplicatePermissions(strNotInheritedUsers)
+            strNotInheritedGroups = RemoveDuplicatePermissions(strNotInheritedGroups)
 
             ' Same two-stage order as in StoreEffectivePermissionFileAsync: inherited allow and
             ' deny first, then the not-inherited deny applied to not-inherited allows plus that
             ' result.
-            GetUserSpecificEffectivePermission(strEnviUser, strAce, strEffectivePermission)
+            ComputeEffectivePermissions(strEnviUser, strAce, strEffectivePermission)
 
             strNotInheritedUsers = strNotInheritedUsers + strEffectivePermission
 
-            GetUserSpecificEffectivePermission(strNotInheritedUsers, strNotInheritedGroups, strDACLPer)
+            ComputeEffectivePermissions(strNotInheritedUsers, strNotInheritedGroups, strDACLPer)
 
-            strDACLPer = ProcessPermissionString(strDACLPer)
+            strDACLPer = RemoveDuplicatePermissions(strDACLPer)
 
             strEffPermission = ""
             strEffPermission = strEffPermission + strDACLPer
-            strEffPermission = ProcessPermissionString(strEffPermission)
+            strEffPermission = RemoveDuplicatePermissions(strEffPermission)
             Dim strAccountDC As String = String.Empty
             Dim strUserName As String = String.Empty
             Dim strPassword As String = String.Empty
@@ -354,7 +354,7 @@ Partial Public Class BuiltinReports
             Dim strAccountTypeofAccount As String = String.Empty
             Dim strAccountName As String = String.Empty
             Dim strAccountDomainName As String = String.Empty
-            GetMemberInfo(sid, strServerName, strAccountName, strAccountTypeofAccount, strAccountDomainName)
+            TranslateAccountSid(sid, strServerName, strAccountName, strAccountTypeofAccount, strAccountDomainName)
 
             If strAccountTypeofAccount = "User" Then
                 ' Well-known and local accounts (EVERYONE, BUILTIN, NT AUTHORITY, or a domain part
@@ -388,7 +388,7 @@ Partial Public Class BuiltinReports
                     ' both run discovery. The ContainsKey re-check below keeps the second Add from
                     ' throwing on a duplicate key.
                     SyncLock (_DomainDCInfoDictionary)
-                        GetDCServerAndVerifyCredential(strDCKey, ObjAccountStatus, strAccountDC, strUserName, strPassword, isHasRights)
+                        GetDomainControllerInfo(strDCKey, ObjAccountStatus, strAccountDC, strUserName, strPassword, isHasRights)
                         ' A failed discovery is not cached, so the next account from this domain
                         ' tries discovery again. objDomainDC stays Nothing and is passed on that
                         ' way to IsMemberOfAdminstrator.
@@ -427,7 +427,7 @@ Partial Public Class BuiltinReports
             ' without one keep an empty status.
             If strAccountTypeofAccount = "User" Then
                 If Not String.IsNullOrEmpty(strAccountDC) Then
-                    GetUserSpecificDirectMembers(strAccountName, strMemberGroup, strAccountDomainName, strAccountDC, strUserName, strPassword, isHasRights)
+                    GetUserADsPath(strAccountName, strMemberGroup, strAccountDomainName, strAccountDC, strUserName, strPassword, isHasRights)
 
                     If Not String.IsNullOrEmpty(strMemberGroup) Then
                         strStatus = String.Empty
@@ -493,7 +493,7 @@ Partial Public Class BuiltinReports
             ' Same "#" split as in StoreEffectivePermissionFileAsync. The rights appended just
             ' above are included in it.
             Dim splitString As [String]() = Split(strEffPermission, "#", -1, CompareMethod.Binary)
-            If Not CheckFullControl(splitString) Then
+            If Not IsFullControl(splitString) Then
                 For incr As Integer = 0 To splitString.Length - 1
                     If Not String.IsNullOrEmpty(splitString(incr)) Then
                         If Not String.IsNullOrEmpty(strCreatedObject.ToString()) Then
@@ -506,39 +506,39 @@ Partial Public Class BuiltinReports
             End If
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' Not exclusive with the full-control check below, which runs either way.
-                If CheckNullOrEmptyArray(splitString) Then
+                If IsArrayEmpty(splitString) Then
                     If Not boolDisabled Then
 
                         ' In this method the access column gets strNotInherited, and the last
                         ' argument is the status text rather than the plain account type.
-                        SaveReportInfoInSQL(SavedFileName, AssignedServerName, strShareName, strFolderName, strFolderPath, strAccountName, "", "", "", strNotInherited, "", "", "", False, strStatus)
+                        StoreEffectivePermissionForUserOLEDB(SavedFileName, AssignedServerName, strShareName, strFolderName, strFolderPath, strAccountName, "", "", "", strNotInherited, "", "", "", False, strStatus)
                     End If
                 End If
-                If CheckFullControl(splitString) Then
+                If IsFullControl(splitString) Then
                     If Not boolDisabled Then
 
-                        SaveReportInfoInSQL(SavedFileName, AssignedServerName, strShareName, strFolderName, strFolderPath, strAccountName, "Full control", "", "", strNotInherited, "", "", "", False, strStatus)
+                        StoreEffectivePermissionForUserOLEDB(SavedFileName, AssignedServerName, strShareName, strFolderName, strFolderPath, strAccountName, "Full control", "", "", strNotInherited, "", "", "", False, strStatus)
                     End If
                 Else
                     If Not boolDisabled Then
-                        SaveReportInfoInSQL(SavedFileName, AssignedServerName, strShareName, strFolderName, strFolderPath, strAccountName, strCreatedObject.ToString(), "", "", strNotInherited, "", "", "", False, strStatus)
+                        StoreEffectivePermissionForUserOLEDB(SavedFileName, AssignedServerName, strShareName, strFolderName, strFolderPath, strAccountName, strCreatedObject.ToString(), "", "", strNotInherited, "", "", "", False, strStatus)
                     End If
                 End If
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDBType.SQLLite Then
-                If CheckNullOrEmptyArray(splitString) Then
+            ElseIf ADConnectionManager.BackEndDatabase = NTFSAuditor_BackEnd_Type.Sqlite Then
+                If IsArrayEmpty(splitString) Then
                     If Not boolDisabled Then
 
-                        PopulateDataInReportsForSQLite(SavedFileName, AssignedServerName, strShareName, strFolderName, strFolderPath, strAccountName, "", "", "", strStatus, strNotInherited, "", "", "", lstDACLStatement)
+                        StoreEffectivePermissionForUser(SavedFileName, AssignedServerName, strShareName, strFolderName, strFolderPath, strAccountName, "", "", "", strStatus, strNotInherited, "", "", "", lstDACLStatement)
                     End If
                 End If
-                If CheckFullControl(splitString) Then
+                If IsFullControl(splitString) Then
                     If Not boolDisabled Then
 
-                        PopulateDataInReportsForSQLite(SavedFileName, AssignedServerName, strShareName, strFolderName, strFolderPath, strAccountName, "Full control", "", "", strStatus, strNotInherited, "", "", "", lstDACLStatement)
+                        StoreEffectivePermissionForUser(SavedFileName, AssignedServerName, strShareName, strFolderName, strFolderPath, strAccountName, "Full control", "", "", strStatus, strNotInherited, "", "", "", lstDACLStatement)
                     End If
                 Else
                     If Not boolDisabled Then
-                        PopulateDataInReportsForSQLite(SavedFileName, AssignedServerName, strShareName, strFolderName, strFolderPath, strAccountName, strCreatedObject.ToString(), "", "", strStatus, strNotInherited, "", "", "", lstDACLStatement)
+                        StoreEffectivePermissionForUser(SavedFileName, AssignedServerName, strShareName, strFolderName, strFolderPath, strAccountName, strCreatedObject.ToString(), "", "", strStatus, strNotInherited, "", "", "", lstDACLStatement)
                     End If
                 End If
 
@@ -547,7 +547,7 @@ Partial Public Class BuiltinReports
 
 
 
-            If ADConnectionManager.BackEndDatabase = BackEndDBType.SQLLite Then
+            If ADConnectionManager.BackEndDatabase = NTFSAuditor_BackEnd_Type.Sqlite Then
 
                 Dim projectedToStr As String = String.Empty
                 If lstDACLStatement.Count > 0 Then
@@ -555,7 +555,7 @@ Partial Public Class BuiltinReports
                 End If
                 ' Unlike StoreEffectivePermissionFileAsync, this call runs even when no row was
                 ' collected, with an empty string.
-                InsertBulkDataIntoBuiltinReports(SavedFileName, projectedToStr)
+                StoreFolderSecurity(SavedFileName, projectedToStr)
 
             End If
         Catch Exp As Exception
@@ -623,7 +623,7 @@ Partial Public Class BuiltinReports
                     isHasRights = objDomainDC.IsHasRights
                 Else
                     SyncLock (_DomainDCInfoDictionary)
-                        GetDCServerAndVerifyCredential(strDomainName, ObjAccountStatus, strAccountDC, strUserName, strPassword, isHasRights)
+                        GetDomainControllerInfo(strDomainName, ObjAccountStatus, strAccountDC, strUserName, strPassword, isHasRights)
                         If strAccountDC = String.Empty Then
                             WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "ProcessUserAndGroupsFromAceList")
                         Else
@@ -655,7 +655,7 @@ Partial Public Class BuiltinReports
                             If dirUserPermissionSet.ContainsKey(strUserSid) AndAlso IsUserMemberOfGroup(strUserSid, strGroupSid, objDomainDC, strGroupName) Then
                                 lstInheritedGroups.Add(strGroupName)
                                 ' All merges for this user finish before
-                                ' ProcessUserEffectivePermission_File reads HTSecurityData below.
+                                ' StoreEffectivePermissionForUserFileAsync reads HTSecurityData below.
                                 MergeGroupPermissionToUser(strGroupSid, strUserSid, DirOtherGroupMembers, HTSecurityData)
                             End If
                         Next
@@ -705,7 +705,7 @@ Partial Public Class BuiltinReports
                         strInheritPermission.Append("Explicitly assigned")
                     End If
 
-                    Me.ProcessUserEffectivePermission_File(strServerName, HTSecurityData, strDomainName, strUserSid, strShareName, strFolderName, strFolderPath, strInheritPermission.ToString(), dirUserPermissionSet, strSearchPattern)
+                    Me.StoreEffectivePermissionForUserFileAsync(strServerName, HTSecurityData, strUserSid, strDomainName, strShareName, strFolderName, strFolderPath, strInheritPermission.ToString(), strSearchPattern)
                     ' Both are reset per user. Without this, group lines and the explicit flag
                     ' would pile up across users.
                     lstInheritedGroups.Clear()
@@ -715,8 +715,8 @@ Partial Public Class BuiltinReports
 
             ' Group rows are stored after all users: first for the other groups, then for the
             ' built-in groups.
-            StoreGroupEffectivePermission_File(strServerName, DirOtherGroupMembers, OtherMemberdir, strShareName, strFolderName, strFolderPath, dirUserPermissionSet)
-            StoreGroupEffectivePermission_File(strServerName, DirBuiltinGroupMembers, BuiltinMemberdir, strShareName, strFolderName, strFolderPath, dirUserPermissionSet)
+            StoreEffectivePermissionFileAsync(strServerName, DirOtherGroupMembers, OtherMemberdir, strShareName, strFolderName, strFolderPath)
+            StoreEffectivePermissionFileAsync(strServerName, DirBuiltinGroupMembers, BuiltinMemberdir, strShareName, strFolderName, strFolderPath)
         Catch ex As Exception
             ' An exception here ends processing for the remaining users and skips storing group
             ' permissions below.
