@@ -49,18 +49,18 @@ Partial Public Class BuiltinReports
 
         Try
 
-            ' The share folder name is the last path segment of the share root in ShareNameU.
-            ShareFolderName = GetShareFolderNameFromUNCPath(ShareNameU)
+            ' The share folder name is the last path segment of the share root in strShareUNCPath.
+            ShareFolderName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             ShareFolderName = Path.GetFileName(ShareFolderName)
 
-            GetUNCPathForLocation(FolderName, FolderPath)
+            GetLocationPath(FolderName, FolderPath)
 
             ' At the share root there is no parent, so InheritedFrom is the share itself. Below
             ' the root, GetDirectoryName drops the last segment and the leading \\ is put back in
             ' front.
-            If String.Equals(ShareNameU, FolderName) Then
+            If String.Equals(strShareUNCPath, FolderName) Then
 
-                InheritedFrom = ShareNameU
+                InheritedFrom = strShareUNCPath
                 ErString = GetShareFolderNameFromUNCPath(FolderName)
                 ErString = Path.GetFileName(ErString)
 
@@ -156,7 +156,7 @@ Partial Public Class BuiltinReports
                 StoreFolderProperties(MainTable, FileName, ShareFolderName & " <" & exMessage & "> ", ErString & " <" & exMessage & "> ", FolderName & " <" & exMessage & "> ", invString, "", rwstring, True)
 
 
-                GetErrorInsertIntoDB(MtFKiZ, FileName, ShareFolderName & " <" & exMessage & "> ", ErString & " <" & exMessage & "> ", FolderName & " <" & exMessage & "> ", rwstring, inhstring, InheritedFromPath, InheritedFromName, TraversingOrder, "", "", "", FolderPath, True)
+                StoreBasicFolderSecurityNestedGroups(MtFKiZ, FileName, ShareFolderName & " <" & exMessage & "> ", ErString & " <" & exMessage & "> ", FolderName & " <" & exMessage & "> ", rwstring, inhstring, InheritedFromPath, InheritedFromName, TraversingOrder, "", "", "", True)
 
             End If
 
@@ -246,22 +246,22 @@ Partial Public Class BuiltinReports
                 rules = Shrdfol.GetAccessRules(True, True, GetType(SecurityIdentifier))
             End If
 
-            GetOwnerNameForTo(ep, ShareFolderPath, "", False, False)
+            ShowDetailedProgressTrack(ep, ShareFolderPath, "", False, False)
 
-            RootShareFolderName = GetShareFolderNameFromUNCPath(ShareNameU)
+            RootShareFolderName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             RootShareFolderName = Path.GetFileName(RootShareFolderName)
 
             For Each Ace In rules
 
                 ' acctname and Accnt are filled from the SID as resolved on ServerName; Accnt
                 ' holds the SID type text tested below.
-                GetDomainNameAccountName(CType(Ace.IdentityReference, SecurityIdentifier), ServerName, acctname, Accnt, "")
+                TranslateAccountSid(CType(Ace.IdentityReference, SecurityIdentifier), ServerName, acctname, Accnt, "")
 
                 ' Reset on every rule, because the call only sets it for masks that need the split
                 ' form.
                 hInherited = False
 
-                aaccessmask = GetFolderFileNativeAccessLevelQuick(Ace.FileSystemRights, hInherited, CArrAllString)
+                aaccessmask = InterpretAccessMaskBasicRights(Ace.FileSystemRights, hInherited, CArrAllString)
 
                 If hInherited = False Then
 
@@ -322,7 +322,7 @@ Partial Public Class BuiltinReports
 
                     aGrpType = "Well Known Sid"
 
-                    ObjectTypeOfReports = mGlob.ObjectType.WKS
+                    ObjectTypeOfReports = mGlob.ObjectType.WellKnownSid
 
                 End If
 
@@ -344,7 +344,7 @@ Partial Public Class BuiltinReports
                     ThreadedGroups.Clear()
                     InhstrnglistFolder.Length = 0
 
-                    GetOwnerNameForTo(ep, CStr(CInt(ObjectTypeOfReports)), String.Empty, True, False)
+                    ShowDetailedProgressTrack(ep, CStr(CInt(ObjectTypeOfReports)), String.Empty, True, False)
 
                     ThreadedGroups = GetMemberShipInformationForNestedGroupsInVulnerabilities(ObjectTypeOfReports, acctname, AssignedServerName, ShareName, ShareFolderName, ShareFolderPath, arulevalue, ainherited, aapplyto, arights, StrDomainName, False)
 
@@ -355,7 +355,7 @@ Partial Public Class BuiltinReports
                         ' The domain controller is looked up again for each user rule when a
                         ' domain name is given. An empty result is only logged, and the status
                         ' lookup below is then skipped.
-                        AssignedDomainController = GetDomainControllerNameInner(StrDomainName, getAce, Nothing, hhinherited, DSAceResults, iiinherited, HasThreadObject, InheritValue)
+                        AssignedDomainController = GetDomainController(StrDomainName, getAce, Nothing, hhinherited, DSAceResults, iiinherited, HasThreadObject, InheritValue)
 
                         If AssignedDomainController = String.Empty Then
 
@@ -367,7 +367,7 @@ Partial Public Class BuiltinReports
 
                     If Not String.IsNullOrEmpty(AssignedDomainController) Then
 
-                        ThListDCtrl(acctname, ThreadedString)
+                        GetUserADsPath(acctname, ThreadedString)
 
                         If Not String.IsNullOrEmpty(ThreadedString) Then
 
@@ -409,7 +409,7 @@ Partial Public Class BuiltinReports
 
                     End If
 
-                ElseIf ObjectTypeOfReports = mGlob.ObjectType.WKS Then
+                ElseIf ObjectTypeOfReports = mGlob.ObjectType.WellKnownSid Then
 
                 End If
 
@@ -519,7 +519,7 @@ Partial Public Class BuiltinReports
 
             End If
 
-            GetUNCPathForLocation(ShareFolderPath, UNCPath)
+            GetLocationPath(ShareFolderPath, UNCPath)
 
             ' Forward slashes are normalised, and only the segment after the first backslash is
             ' kept. "SRV\Admins" becomes "Admins"; "A\B\C" becomes "B".
@@ -550,7 +550,7 @@ Partial Public Class BuiltinReports
 
             End If
 
-            GetOwnerNameForTo(ep, srvgroupname, String.Empty, True, False)
+            ShowDetailedProgressTrack(ep, srvgroupname, String.Empty, True, False)
 
             Dim level As Integer = 2
             ' -1 is MAX_PREFERRED_LENGTH, so the API allocates a buffer large enough for every
@@ -599,13 +599,13 @@ Partial Public Class BuiltinReports
 
                                 ' Well-known groups fail both this test and the one below, so they
                                 ' are neither written nor expanded.
-                                If (LocalGrpInfo2.SidUsage <> NTFSSecurityManagementSuiteCommon.Utilities.SidNameUse.SidTypeGroup) And (LocalGrpInfo2.SidUsage <> NTFSSecurityManagementSuiteCommon.Utilities.SidNameUse.SidTypeWellKnownGroup) Then
+                                If (LocalGrpInfo2.SidUsage <> NTFSSecurityManagementSuiteCommon.mGlob.SID_NAME_USAGE.SidTypeGroup) And (LocalGrpInfo2.SidUsage <> NTFSSecurityManagementSuiteCommon.mGlob.SID_NAME_USAGE.SidTypeWellKnownGroup) Then
 
-                                    If LocalGrpInfo2.SidUsage = NTFSSecurityManagementSuiteCommon.Utilities.SidNameUse.SidTypeUser Then
+                                    If LocalGrpInfo2.SidUsage = NTFSSecurityManagementSuiteCommon.mGlob.SID_NAME_USAGE.SidTypeUser Then
 
                                         ObjectType = "User"
 
-                                    ElseIf LocalGrpInfo2.SidUsage = NTFSSecurityManagementSuiteCommon.Utilities.SidNameUse.SidTypeDomain Then
+                                    ElseIf LocalGrpInfo2.SidUsage = NTFSSecurityManagementSuiteCommon.mGlob.SID_NAME_USAGE.SidTypeDomain Then
 
                                         ObjectType = "WellKnownSid"
 
@@ -615,10 +615,10 @@ Partial Public Class BuiltinReports
                                     ' walked.
                                     TraversalOrder = GroupName
 
-                                    GetErrorInsertIntoDB(MtFKiZ, ServerName, ShareName, ShareFolderName, ShareFolderPath, MemberName, Permissions, Inherited, ApplyTo, ObjectType, AccessType, "", TraversalOrder, UNCPath, False)
+                                    StoreBasicFolderSecurityNestedGroups(MtFKiZ, ServerName, ShareName, ShareFolderName, ShareFolderPath, MemberName, Permissions, Inherited, ApplyTo, ObjectType, AccessType, "", TraversalOrder, False)
 
 
-                                ElseIf (LocalGrpInfo2.SidUsage = NTFSSecurityManagementSuiteCommon.Utilities.SidNameUse.SidTypeGroup) And (LocalGrpInfo2.SidUsage <> NTFSSecurityManagementSuiteCommon.Utilities.SidNameUse.SidTypeWellKnownGroup) Then
+                                ElseIf (LocalGrpInfo2.SidUsage = NTFSSecurityManagementSuiteCommon.mGlob.SID_NAME_USAGE.SidTypeGroup) And (LocalGrpInfo2.SidUsage <> NTFSSecurityManagementSuiteCommon.mGlob.SID_NAME_USAGE.SidTypeWellKnownGroup) Then
 
                                     If Not String.IsNullOrEmpty(TraversalOrder) Then
 
@@ -675,14 +675,14 @@ Partial Public Class BuiltinReports
 
                         gName = Marshal.PtrToStringUni(lgrInfo2.DomainAndName)
 
-                        If (lgrInfo2.SidUsage <> NTFSSecurityManagementSuiteCommon.Utilities.SidNameUse.SidTypeGroup) And (lgrInfo2.SidUsage <> NTFSSecurityManagementSuiteCommon.Utilities.SidNameUse.SidTypeWellKnownGroup) Then
+                        If (lgrInfo2.SidUsage <> NTFSSecurityManagementSuiteCommon.mGlob.SID_NAME_USAGE.SidTypeGroup) And (lgrInfo2.SidUsage <> NTFSSecurityManagementSuiteCommon.mGlob.SID_NAME_USAGE.SidTypeWellKnownGroup) Then
 
 
-                            If lgrInfo2.SidUsage = NTFSSecurityManagementSuiteCommon.Utilities.SidNameUse.SidTypeUser Then
+                            If lgrInfo2.SidUsage = NTFSSecurityManagementSuiteCommon.mGlob.SID_NAME_USAGE.SidTypeUser Then
 
                                 ObjectType = "User"
 
-                                ThListDCtrl(gName, UserStatus)
+                                GetUserADsPath(gName, UserStatus)
 
                                 If Not String.IsNullOrEmpty(UserStatus) Then
 
@@ -717,7 +717,7 @@ Partial Public Class BuiltinReports
                                 End If
 
 
-                            ElseIf lgrInfo2.SidUsage = NTFSSecurityManagementSuiteCommon.Utilities.SidNameUse.SidTypeDomain Then
+                            ElseIf lgrInfo2.SidUsage = NTFSSecurityManagementSuiteCommon.mGlob.SID_NAME_USAGE.SidTypeDomain Then
 
                                 ObjectType = "WellKnownSid"
 
@@ -725,9 +725,9 @@ Partial Public Class BuiltinReports
 
                             TraversalOrder = GroupName
 
-                            GetErrorInsertIntoDB(MtFKiZ, ServerName, ShareName, ShareFolderName, ShareFolderPath, gName, Permissions, Inherited, ApplyTo, ObjectType, AccessType, "", TraversalOrder, UNCPath, False)
+                            StoreBasicFolderSecurityNestedGroups(MtFKiZ, ServerName, ShareName, ShareFolderName, ShareFolderPath, gName, Permissions, Inherited, ApplyTo, ObjectType, AccessType, "", TraversalOrder, False)
 
-                        ElseIf (lgrInfo2.SidUsage = NTFSSecurityManagementSuiteCommon.Utilities.SidNameUse.SidTypeGroup) And (lgrInfo2.SidUsage <> NTFSSecurityManagementSuiteCommon.Utilities.SidNameUse.SidTypeWellKnownGroup) Then
+                        ElseIf (lgrInfo2.SidUsage = NTFSSecurityManagementSuiteCommon.mGlob.SID_NAME_USAGE.SidTypeGroup) And (lgrInfo2.SidUsage <> NTFSSecurityManagementSuiteCommon.mGlob.SID_NAME_USAGE.SidTypeWellKnownGroup) Then
 
                             If Not String.IsNullOrEmpty(TraversalOrder) Then
 
