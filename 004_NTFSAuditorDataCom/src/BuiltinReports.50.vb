@@ -14,7 +14,7 @@ Partial Public Class BuiltinReports
         ' dicaf, dicpf and dictf are sets of the group/alias, user and well-known SIDs seen, with
         ' key and value both equal to the SID. dicdf/dict, dicff/disf and dicef/dirac hold the
         ' rights text for those same three kinds, keyed by SID plus suffix. The first of each pair
-        ' gets the AccessTypes text, the second the FileSystemRight text.
+        ' gets the InterpretAccessMaskBasicRights text, the second the GetAceRights text.
         Dim dicaf As New Dictionary(Of String, String)
         Dim dicdf As New Dictionary(Of String, String)
         Dim dicef As New Dictionary(Of String, String)
@@ -61,18 +61,18 @@ Partial Public Class BuiltinReports
                 ' The branches below depend on domac as it stands after this call. domac is not
                 ' cleared inside the loop. A value other than "Alias", "Group", "User" or "Well
                 ' Known Sid" adds nothing for this rule.
-                GetSecurityDescriptor(CType(acebrf.IdentityReference, SecurityIdentifier), Truste, dom, domac, "")
+                TranslateAccountSid(CType(acebrf.IdentityReference, SecurityIdentifier), Truste, dom, domac, "")
 
-                ' acs is cleared before AccessTypes, and whatever AccessTypes leaves in it is
+                ' acs is cleared before InterpretAccessMaskBasicRights, and whatever InterpretAccessMaskBasicRights leaves in it is
                 ' replaced three lines down.
                 acs = String.Empty
                 permit = False
                 ' af is the text stored in dicdf, dicff and dicef.
-                af = AccessTypes(acebrf.FileSystemRights, permit, acs)
+                af = InterpretAccessMaskBasicRights(acebrf.FileSystemRights, permit, acs)
 
                 ' conty, copied into acs, is the text stored in dict, disf and dirac. Both texts
                 ' come from the same FileSystemRights value.
-                conty = FileSystemRight(acebrf.FileSystemRights)
+                conty = GetAceRights(acebrf.FileSystemRights)
                 ad = af
                 acs = conty
 
@@ -97,7 +97,7 @@ Partial Public Class BuiltinReports
                             ' When a key repeats, the new text is put in front of the stored text
                             ' with no separator. For example, a first rule giving "R" and a second
                             ' giving "W" leave "WR". Any delimiter must already be part of the
-                            ' text from AccessTypes or FileSystemRight.
+                            ' text from InterpretAccessMaskBasicRights or GetAceRights.
                             If Not dicdf.ContainsKey(acebrf.IdentityReference.Value & SUCCESS) Then
                                 dicdf.Add(acebrf.IdentityReference.Value & SUCCESS, af)
                             Else
@@ -174,8 +174,8 @@ Partial Public Class BuiltinReports
                             dicpf.Add(acebrf.IdentityReference.Value, acebrf.IdentityReference.Value)
                         End If
 
-                        ' Same layout as for groups, with dicff taking the AccessTypes text and
-                        ' disf the FileSystemRight text.
+                        ' Same layout as for groups, with dicff taking the InterpretAccessMaskBasicRights text and
+                        ' disf the GetAceRights text.
                         If acebrf.IsInherited = True Then
 
 
@@ -277,7 +277,7 @@ Partial Public Class BuiltinReports
                                 End If
                             End If
 
-                            ' Second check on the same rule, this time for the FileSystemRight
+                            ' Second check on the same rule, this time for the GetAceRights
                             ' text in dirac.
                             If IsPermissionAppllicableAudit(acebrf) = True Then
                                 If Not dirac.ContainsKey(acebrf.IdentityReference.Value & SUCCESS) Then
@@ -813,11 +813,11 @@ Partial Public Class BuiltinReports
             ' per-principal-class report; otherwise the per-column report is used.
             If fb.Count > 0 Then
                 ' Both report methods take the nine dictionaries by position in the same order:
-                ' users, groups, then well-known accounts, each as set, AccessTypes text, then
-                ' FileSystemRight text.
-                SeperatePermissionsForClassSecurityPrincipal(dicpf, dicff, disf, dicaf, dicdf, dict, dictf, dicef, dirac, itemKey, itemName, folderPath, itemPath, itemDetail, TYPE_FOLDER)
+                ' users, groups, then well-known accounts, each as set, InterpretAccessMaskBasicRights text, then
+                ' GetAceRights text.
+                SearchAuditEntriesForPrincipalPermissions(dicpf, dicff, disf, dicaf, dicdf, dict, dictf, dicef, dirac, itemKey, itemName, folderPath, itemPath, itemDetail, TYPE_FOLDER)
             Else
-                SeperatePermissionsForDifferentColumn(dicpf, dicff, disf, dicaf, dicdf, dict, dictf, dicef, dirac, itemKey, itemName, folderPath, itemPath, itemDetail, TYPE_FOLDER)
+                MapPrincipals(dicpf, dicff, disf, dicaf, dicdf, dict, dictf, dicef, dirac, itemKey, itemName, folderPath, itemPath, itemDetail, TYPE_FOLDER)
             End If
         Catch ex As Exception
             ' Any failure, from reading the audit section to writing the report, ends here. Only
