@@ -14,7 +14,7 @@ Partial Public Class BuiltinReports
     ''' <summary>
     ''' Sorts the rules of one file by account kind (group or alias, user, well-known SID), by allow
     ''' or deny, and by inherited or explicit origin. It then applies the report's permission and
-    ''' account filters and passes the result to AddSIDToList or AddSIDToListFolderByAccout. Any
+    ''' account filters and passes the result to SearchAllItemsPermissionFromDictionary or SearchForSpecificUsersPermissionFromDictionary. Any
     ''' exception is logged and swallowed, so a failing file reports nothing and the caller is not
     ''' told.
     ''' </summary>
@@ -34,8 +34,8 @@ Partial Public Class BuiltinReports
         Dim UserList As New Dictionary(Of String, String)
         ' Naming rule for the dictionaries: UserList, GroupList and SpecialList hold each SID
         ' string once, as both key and value. The "InclusionList" dictionaries hold the
-        ' basic-rights text from TranslateAccessRight. UserAllowExclusionList, GroupAllow and
-        ' SpecialAllow hold the advanced-rights text from TranslateAdvancedAccessRight. In all
+        ' basic-rights text from InterpretAccessMaskBasicRights. UserAllowExclusionList, GroupAllow and
+        ' SpecialAllow hold the advanced-rights text from GetAceRights. In all
         ' six, the key is the SID string plus a suffix: ALLOW, "$AllowNI", DENY or "$DenyNI". Deny
         ' entries go into these same "Allow" dictionaries and differ only by that suffix.
         Dim UserAllowInclusionList As New Dictionary(Of String, String)
@@ -70,7 +70,7 @@ Partial Public Class BuiltinReports
             ' ExcludeInheritance set, only explicit rules come back, so every IsInherited branch
             ' below sees False and no ALLOW or DENY key is ever filled. Asking for
             ' SecurityIdentifier means IdentityReference.Value is the SID string form (S-1-...),
-            ' not an account name; TypeOfAccount does the resolving.
+            ' not an account name; TranslateAccountSid does the resolving.
             If ExcludeInheritance = True Then
                 ace = acl.GetAccessRules(True, False, GetType(System.Security.Principal.SecurityIdentifier))
             Else
@@ -82,15 +82,15 @@ Partial Public Class BuiltinReports
             For Each ar As FileSystemAccessRule In ace
                 ' AccountType and Domain are declared outside the loop, and the branches below
                 ' read them as left by this call.
-                TypeOfAccount(ar.IdentityReference, ServerName, Domain, AccountType, "")
+                TranslateAccountSid(ar.IdentityReference, ServerName, Domain, AccountType, "")
 
                 Dim NTFSPermission As String = String.Empty
                 Dim isTrue As Boolean = False
                 ' After this, NTFSPerm holds the basic-rights text and NTFSPermission is replaced
-                ' by the advanced-rights text. Whatever TranslateAccessRight wrote into
+                ' by the advanced-rights text. Whatever InterpretAccessMaskBasicRights wrote into
                 ' NTFSPermission is therefore discarded.
-                NTFSPerm = TranslateAccessRight(ar.FileSystemRights, isTrue, NTFSPermission)
-                AccessMask = TranslateAdvancedAccessRight(ar.FileSystemRights)
+                NTFSPerm = InterpretAccessMaskBasicRights(ar.FileSystemRights, isTrue, NTFSPermission)
+                AccessMask = GetAceRights(ar.FileSystemRights)
                 FullString = NTFSPerm
                 NTFSPermission = AccessMask
 
@@ -476,11 +476,11 @@ Partial Public Class BuiltinReports
 
             Next ar
 
-            ' Permission filter when FolderPermissionLevel is 3. The flags are raised by rules
+            ' Permission filter when InheritanceMode is 3. The flags are raised by rules
             ' whose rights are NOT among the requested ones: inherited rules raise SpecialMatch
             ' and explicit ones raise ExplicitMatch. Both flags are cleared first, so nothing from
             ' the first pass carries over.
-            If NotExact = True And FolderPermissionLevel = 3 Then
+            If NotExact = True And InheritanceMode = 3 Then
                 SpecialMatch = False
                 ExplicitMatch = False
                 If BasicPermissions.Count > 0 Or CommonPermissions.Count > 0 Then
@@ -493,8 +493,8 @@ Partial Public Class BuiltinReports
                         Dim isTrue As Boolean = False
                         ' NTFSPerm and AccessMask are recomputed per rule here, replacing the
                         ' values left by the first pass.
-                        NTFSPerm = TranslateAccessRight(ar.FileSystemRights, isTrue, NTFSPermission)
-                        AccessMask = TranslateAdvancedAccessRight(ar.FileSystemRights)
+                        NTFSPerm = InterpretAccessMaskBasicRights(ar.FileSystemRights, isTrue, NTFSPermission)
+                        AccessMask = GetAceRights(ar.FileSystemRights)
                         FullString = NTFSPerm
                         NTFSPermission = AccessMask
                         If BasicPermissions.Count > 0 Then
@@ -539,7 +539,7 @@ Partial Public Class BuiltinReports
                         ' repeated names are kept once.
                         Dim AdvancedAttributes() As String = AccessMask.Split(Separator, StringSplitOptions.RemoveEmptyEntries)
 
-                        If ArrayEmptyOrNothing(AdvancedAttributes) = False Then
+                        If IsArrayEmpty(AdvancedAttributes) = False Then
                             For Each AdvancedAttribute As String In AdvancedAttributes
                                 If String.IsNullOrEmpty(AdvancedAttribute) = False Then
                                     If ReceivedAdvancedPermissions.Contains(AdvancedAttribute) = False Then
@@ -569,7 +569,7 @@ Partial Public Class BuiltinReports
 
             ' Permission filter for every other level. Here a hit (exact = True) means the file
             ' holds the requested rights.
-            If NotExact = True And FolderPermissionLevel <> 3 Then
+            If NotExact = True And InheritanceMode <> 3 Then
                 If BasicPermissions.Count > 0 Or CommonPermissions.Count > 0 Then
                     Dim alBSP As New List(Of String)
                     Dim alCSP As New List(Of String)
@@ -577,8 +577,8 @@ Partial Public Class BuiltinReports
 
                         Dim NTFSPermission As String = String.Empty
                         Dim isTrue As Boolean = False
-                        NTFSPerm = TranslateAccessRight(ar.FileSystemRights, isTrue, NTFSPermission)
-                        AccessMask = TranslateAdvancedAccessRight(ar.FileSystemRights)
+                        NTFSPerm = InterpretAccessMaskBasicRights(ar.FileSystemRights, isTrue, NTFSPermission)
+                        AccessMask = GetAceRights(ar.FileSystemRights)
                         FullString = NTFSPerm
                         NTFSPermission = AccessMask
                         If BasicPermissions.Count > 0 Then
@@ -638,7 +638,7 @@ Partial Public Class BuiltinReports
                         Dim NotReceivedAdvancedPermissions As New List(Of String)
                         Dim AdvancedAttributes() As String = AccessMask.Split(Separator, StringSplitOptions.RemoveEmptyEntries)
 
-                        If ArrayEmptyOrNothing(AdvancedAttributes) = False Then
+                        If IsArrayEmpty(AdvancedAttributes) = False Then
                             For Each AdvancedAttribute As String In AdvancedAttributes
                                 If String.IsNullOrEmpty(AdvancedAttribute) = False Then
                                     If ReceivedAdvancedPermissions.Contains(AdvancedAttribute) = False Then
@@ -679,16 +679,16 @@ Partial Public Class BuiltinReports
 
             ' Account-only filter for levels other than 3. It runs only when no permission filter
             ' is set.
-            If FolderPermissionLevel <> 3 Then
-                If NotExactAccount AndAlso FolderByAccount.Count > 0 AndAlso BasicPermissions.Count <= 0 AndAlso CommonPermissions.Count <= 0 AndAlso AdvancedPermissions.Count <= 0 Then
+            If InheritanceMode <> 3 Then
+                If NotExactAccount AndAlso fb.Count > 0 AndAlso BasicPermissions.Count <= 0 AndAlso CommonPermissions.Count <= 0 AndAlso AdvancedPermissions.Count <= 0 Then
                     Dim lsserial As New Dictionary(Of String, List(Of String))
                     For Each acr As FileSystemAccessRule In ace
                         Dim serialadvperm As New List(Of String)
-                        TypeOfAccount(acr.IdentityReference, ServerName, Domain, AccountType, "")
+                        TranslateAccountSid(acr.IdentityReference, ServerName, Domain, AccountType, "")
                         ' A lookup tries the lower-case, upper-case and unchanged forms of Domain.
-                        ' Unless FolderByAccount itself ignores case, a key stored in mixed case
+                        ' Unless fb itself ignores case, a key stored in mixed case
                         ' that differs from Domain only by case is not found.
-                        If FolderByAccount.ContainsKey(Domain.ToLower) Or FolderByAccount.ContainsKey(Domain.ToUpper) Or FolderByAccount.ContainsKey(Domain) Then
+                        If fb.ContainsKey(Domain.ToLower) Or fb.ContainsKey(Domain.ToUpper) Or fb.ContainsKey(Domain) Then
                             If lsserial.ContainsKey(Domain.ToLower) = False And lsserial.ContainsKey(Domain.ToUpper) = False And lsserial.ContainsKey(Domain) = False Then
                                 ' The key is stored lower-cased, so the three-form check above
                                 ' still finds it on the next rule.
@@ -701,9 +701,9 @@ Partial Public Class BuiltinReports
                     ' is present. For example, three requested and one found gives True; one
                     ' requested and none found gives False.
                     If ShowExactAccount Then
-                        If FolderByAccount.Count = lsserial.Count Then
+                        If fb.Count = lsserial.Count Then
                             ExactAccountMatch = True
-                        ElseIf FolderByAccount.Count > 1 And lsserial.Count > 0 Then
+                        ElseIf fb.Count > 1 And lsserial.Count > 0 Then
                             ExactAccountMatch = True
                         Else
                             ExactAccountMatch = False
@@ -711,7 +711,7 @@ Partial Public Class BuiltinReports
                     Else
                         ' Otherwise, every requested account must be present.
                         If lsserial.Count > 0 Then
-                            If FolderByAccount.Count >= 1 And FolderByAccount.Count = lsserial.Count Then
+                            If fb.Count >= 1 And fb.Count = lsserial.Count Then
                                 ExactAccountMatch = True
                             Else
                                 ExactAccountMatch = False
@@ -727,8 +727,8 @@ Partial Public Class BuiltinReports
             ' Account-only filter for level 3. Rules for requested accounts raise the flags only
             ' when both ACLSelectAccount and ExactAccount are set; then inherited rules set
             ' mismatchfolderboolean and explicit ones set matchfolder.
-            If FolderPermissionLevel = 3 Then
-                If NotExactAccount AndAlso FolderByAccount.Count > 0 AndAlso BasicPermissions.Count <= 0 AndAlso CommonPermissions.Count <= 0 AndAlso AdvancedPermissions.Count <= 0 Then
+            If InheritanceMode = 3 Then
+                If NotExactAccount AndAlso fb.Count > 0 AndAlso BasicPermissions.Count <= 0 AndAlso CommonPermissions.Count <= 0 AndAlso AdvancedPermissions.Count <= 0 Then
                     Dim serialaccount As New Dictionary(Of String, List(Of String))
                     Dim mismatchfolderboolean As Boolean = False
                     Dim matchfolder As Boolean = False
@@ -736,9 +736,9 @@ Partial Public Class BuiltinReports
                     ExplicitMatch = False
                     For Each acr As FileSystemAccessRule In ace
                         Dim serialadvperm As New List(Of String)
-                        TypeOfAccount(acr.IdentityReference, ServerName, Domain, AccountType, "")
-                        If FolderByAccount.Count > 0 Then
-                            If FolderByAccount.ContainsKey(Domain.ToLower) Or FolderByAccount.ContainsKey(Domain.ToUpper) Or FolderByAccount.ContainsKey(Domain) Then
+                        TranslateAccountSid(acr.IdentityReference, ServerName, Domain, AccountType, "")
+                        If fb.Count > 0 Then
+                            If fb.ContainsKey(Domain.ToLower) Or fb.ContainsKey(Domain.ToUpper) Or fb.ContainsKey(Domain) Then
                                 If serialaccount.ContainsKey(Domain.ToLower) = False And serialaccount.ContainsKey(Domain.ToUpper) = False And serialaccount.ContainsKey(Domain) = False Then
                                     ' Unlike the block above, the key here keeps the casing of
                                     ' Domain.
@@ -753,7 +753,7 @@ Partial Public Class BuiltinReports
                                     End If
                                 End If
                             ElseIf ACLSelectAccount = True AndAlso NotExactAccount = True Then
-                                For Each lst As String In FolderByAccount.Keys
+                                For Each lst As String In fb.Keys
                                     If acr.IsInherited Then
                                         mismatchfolderboolean = True
                                     Else
@@ -766,7 +766,7 @@ Partial Public Class BuiltinReports
                     ' When every requested account was found, both flags are cleared; otherwise
                     ' they take the values gathered above.
                     If ShowExactAccount = True And NotExactAccount = True Then
-                        If serialaccount.Count = FolderByAccount.Count Then
+                        If serialaccount.Count = fb.Count Then
                             SpecialMatch = False
                             ExplicitMatch = False
                         Else
@@ -795,19 +795,19 @@ Partial Public Class BuiltinReports
 
             ' Level 3 with both account and permission filters. A requested permission held by a
             ' requested account sets exact, whether the rule is inherited or explicit.
-            If FolderPermissionLevel = 3 And NotExactAccount = True And NotExact = True Then
-                If FolderByAccount.Count > 0 Then
+            If InheritanceMode = 3 And NotExactAccount = True And NotExact = True Then
+                If fb.Count > 0 Then
                     If BasicPermissions.Count > 0 Or CommonPermissions.Count > 0 Or AdvancedPermissions.Count > 0 Then
                         ExplicitMatch = False
                         SpecialMatch = False
                         For Each acr As FileSystemAccessRule In ace
                             Dim NTFSPermission As String = String.Empty
                             Dim isTrue As Boolean = False
-                            NTFSPerm = TranslateAccessRight(acr.FileSystemRights, isTrue, NTFSPermission)
-                            AccessMask = TranslateAdvancedAccessRight(acr.FileSystemRights)
+                            NTFSPerm = InterpretAccessMaskBasicRights(acr.FileSystemRights, isTrue, NTFSPermission)
+                            AccessMask = GetAceRights(acr.FileSystemRights)
                             FullString = NTFSPerm
                             NTFSPermission = AccessMask
-                            TypeOfAccount(acr.IdentityReference, ServerName, Domain, AccountType, "")
+                            TranslateAccountSid(acr.IdentityReference, ServerName, Domain, AccountType, "")
                             Dim alBasicSpecialPerm As New List(Of String)
                             alBasicSpecialPerm = GetSeperatedBasicPermissions(NTFSPerm)
                             If BasicPermissions.Count > 0 Or CommonPermissions.Count > 0 Then
@@ -815,7 +815,7 @@ Partial Public Class BuiltinReports
                                     If alBasicSpecialPerm.Count > 0 Then
                                         For Each arg As String In BasicPermissions
                                             If String.Equals(arg, alBasicSpecialPerm(0), StringComparison.InvariantCultureIgnoreCase) Then
-                                                For Each fa As String In FolderByAccount.Keys
+                                                For Each fa As String In fb.Keys
                                                     If String.Equals(fa, Domain, StringComparison.InvariantCultureIgnoreCase) AndAlso acr.IsInherited Then
                                                         exact = True
                                                     End If
@@ -831,7 +831,7 @@ Partial Public Class BuiltinReports
                                             ' ExplicitMatch is raised in every other case,
                                             ' including when the account does match.
                                             If String.Equals(arg, alBasicSpecialPerm(0), StringComparison.InvariantCultureIgnoreCase) = False Then
-                                                For Each fa As String In FolderByAccount.Keys
+                                                For Each fa As String In fb.Keys
                                                     If String.Equals(fa, Domain, StringComparison.InvariantCultureIgnoreCase) = False AndAlso acr.IsInherited Then
                                                         SpecialMatch = True
                                                     Else
@@ -851,7 +851,7 @@ Partial Public Class BuiltinReports
                                     If alBasicSpecialPerm.Count <= 0 Then
                                         For Each com As String In CommonPermissions
                                             If String.Equals(com, NTFSPerm, StringComparison.InvariantCultureIgnoreCase) Then
-                                                For Each fa As String In FolderByAccount.Keys
+                                                For Each fa As String In fb.Keys
                                                     If String.Equals(fa, Domain, StringComparison.InvariantCultureIgnoreCase) AndAlso acr.IsInherited Then
                                                         exact = True
                                                     End If
@@ -861,7 +861,7 @@ Partial Public Class BuiltinReports
                                                 Next
                                             End If
                                             If String.Equals(com, NTFSPerm, StringComparison.InvariantCultureIgnoreCase) = False Then
-                                                For Each fa As String In FolderByAccount.Keys
+                                                For Each fa As String In fb.Keys
                                                     If String.Equals(fa, Domain, StringComparison.InvariantCultureIgnoreCase) = False AndAlso acr.IsInherited Then
                                                         SpecialMatch = True
                                                     Else
@@ -880,7 +880,7 @@ Partial Public Class BuiltinReports
                                     Dim NotReceivedAdvancedPermissions As New List(Of String)
                                     Dim AdvancedAttributes() As String = AccessMask.Split(Separator, StringSplitOptions.RemoveEmptyEntries)
 
-                                    If ArrayEmptyOrNothing(AdvancedAttributes) = False Then
+                                    If IsArrayEmpty(AdvancedAttributes) = False Then
                                         For Each AdvancedAttribute As String In AdvancedAttributes
                                             If String.IsNullOrEmpty(AdvancedAttribute) = False Then
                                                 If ReceivedAdvancedPermissions.Contains(AdvancedAttribute) = False Then
@@ -891,7 +891,7 @@ Partial Public Class BuiltinReports
                                         Next AdvancedAttribute
                                     End If
 
-                                    For Each adv As String In FolderByAccount.Keys
+                                    For Each adv As String In fb.Keys
                                         ' And evaluates both sides, so IsListMatchesExactly runs
                                         ' for every requested account, matching or not.
                                         If String.Equals(adv, Domain, StringComparison.InvariantCultureIgnoreCase) And IsListMatchesExactly(ReceivedAdvancedPermissions, AdvancedPermissions, exactMatch, NotReceivedAdvancedPermissions) AndAlso acr.IsInherited Then
@@ -918,8 +918,8 @@ Partial Public Class BuiltinReports
 
             ' Other levels with both filters. bof collects the requested accounts that hold a
             ' requested basic or common permission; it decides ExactAccountMatch below.
-            If FolderPermissionLevel <> 3 And NotExactAccount = True And NotExact = True Then
-                If FolderByAccount.Count > 0 Then
+            If InheritanceMode <> 3 And NotExactAccount = True And NotExact = True Then
+                If fb.Count > 0 Then
                     If BasicPermissions.Count > 0 Or CommonPermissions.Count > 0 Or AdvancedPermissions.Count > 0 Then
                         ' Clears any hit found by the permission-only block above, so only this
                         ' combined test counts.
@@ -930,11 +930,11 @@ Partial Public Class BuiltinReports
                         For Each acr As FileSystemAccessRule In ace
                             Dim NTFSPermission As String = String.Empty
                             Dim isTrue As Boolean = False
-                            NTFSPerm = TranslateAccessRight(acr.FileSystemRights, isTrue, NTFSPermission)
-                            AccessMask = TranslateAdvancedAccessRight(acr.FileSystemRights)
+                            NTFSPerm = InterpretAccessMaskBasicRights(acr.FileSystemRights, isTrue, NTFSPermission)
+                            AccessMask = GetAceRights(acr.FileSystemRights)
                             FullString = NTFSPerm
                             NTFSPermission = AccessMask
-                            TypeOfAccount(acr.IdentityReference, ServerName, Domain, AccountType, "")
+                            TranslateAccountSid(acr.IdentityReference, ServerName, Domain, AccountType, "")
                             Dim alBasicSpecialPerm As New List(Of String)
                             alBasicSpecialPerm = GetSeperatedBasicPermissions(NTFSPerm)
                             If BasicPermissions.Count > 0 Or CommonPermissions.Count > 0 Then
@@ -944,7 +944,7 @@ Partial Public Class BuiltinReports
                                         For Each argument As String In BasicPermissions
                                             If String.Equals(argument, alBasicSpecialPerm(0), StringComparison.InvariantCultureIgnoreCase) Then
 
-                                                For Each basicfolder As String In FolderByAccount.Keys
+                                                For Each basicfolder As String In fb.Keys
                                                     If String.Equals(basicfolder, Domain, StringComparison.InvariantCultureIgnoreCase) AndAlso acr.IsInherited AndAlso bof.Contains(basicfolder) = False Then
                                                         bof.Add(basicfolder)
                                                     End If
@@ -964,7 +964,7 @@ Partial Public Class BuiltinReports
 
                                         For Each comm As String In CommonPermissions
                                             If String.Equals(comm, NTFSPerm, StringComparison.InvariantCultureIgnoreCase) Then
-                                                For Each c As String In FolderByAccount.Keys
+                                                For Each c As String In fb.Keys
                                                     If String.Equals(c, Domain, StringComparison.InvariantCultureIgnoreCase) AndAlso acr.IsInherited AndAlso bof.Contains(c) = False Then
                                                         bof.Add(c)
                                                     End If
@@ -985,7 +985,7 @@ Partial Public Class BuiltinReports
                                     Dim NotReceivedAdvancedPermissions As New List(Of String)
                                     Dim AdvancedAttributes() As String = AccessMask.Split(Separator, StringSplitOptions.RemoveEmptyEntries)
 
-                                    If ArrayEmptyOrNothing(AdvancedAttributes) = False Then
+                                    If IsArrayEmpty(AdvancedAttributes) = False Then
                                         For Each AdvancedAttribute As String In AdvancedAttributes
                                             If String.IsNullOrEmpty(AdvancedAttribute) = False Then
                                                 If ReceivedAdvancedPermissions.Contains(AdvancedAttribute) = False Then
@@ -996,7 +996,7 @@ Partial Public Class BuiltinReports
                                         Next AdvancedAttribute
                                     End If
 
-                                    For Each adv As String In FolderByAccount.Keys
+                                    For Each adv As String In fb.Keys
                                         If String.Equals(adv, Domain, StringComparison.InvariantCultureIgnoreCase) And IsListMatchesExactly(ReceivedAdvancedPermissions, AdvancedPermissions, exactMatch, NotReceivedAdvancedPermissions) AndAlso acr.IsInherited Then
                                             exact = True
                                         End If
@@ -1041,7 +1041,7 @@ Partial Public Class BuiltinReports
                         ' the account-only block above cannot have run.
                         If BasicPermissions.Count > 0 Or CommonPermissions.Count > 0 Then
                             If ShowExactAccount Then
-                                If FolderByAccount.Count = bof.Count Then
+                                If fb.Count = bof.Count Then
                                     ExactAccountMatch = True
                                 Else
                                     ExactAccountMatch = False
@@ -1062,16 +1062,16 @@ Partial Public Class BuiltinReports
 
 
             ' This clears a class-level list. The account filter has already been applied for this
-            ' file, but the clear changes the dispatch below (no FolderByAccount path) and every
+            ' file, but the clear changes the dispatch below (no fb path) and every
             ' later call that reads the list.
             If OnlyUsers = True Or OnlyGroup = True Then
-                FolderByAccount.Clear()
+                fb.Clear()
             End If
 
             ' Level 3 with no filters at all: the flags only say whether the file has any
             ' inherited or any explicit rule.
-            If FolderPermissionLevel = 3 Then
-                If FolderByAccount.Count <= 0 Then
+            If InheritanceMode = 3 Then
+                If fb.Count <= 0 Then
                     If BasicPermissions.Count <= 0 AndAlso CommonPermissions.Count <= 0 AndAlso AdvancedPermissions.Count <= 0 Then
                         ExplicitMatch = False
                         SpecialMatch = False
@@ -1093,11 +1093,11 @@ Partial Public Class BuiltinReports
                 If NotExactAccount Or NotExact Then
                     ' When the account filter matched (with a non-empty account list) or the
                     ' permission filter set exact, nothing is passed on for this file.
-                    ' AddSIDToList is called only when neither holds.
-                    If (FolderByAccount.Count > 0 And ExactAccountMatch) Or (NotExact = True And exact = True) Then
+                    ' SearchAllItemsPermissionFromDictionary is called only when neither holds.
+                    If (fb.Count > 0 And ExactAccountMatch) Or (NotExact = True And exact = True) Then
 
                     Else
-                        AddSIDToList(UserList, UserAllowInclusionList, UserAllowExclusionList, GroupList, GroupAllowInclusionList, GroupAllow, SpecialList, SpecialAllowInclusionList, SpecialAllow, UN, DN, FilePath, FolderPermission, ComputerName, TYPE_FILE, SpecialMatch, ExplicitMatch, exact)
+                        SearchAllItemsPermissionFromDictionary(UserList, UserAllowInclusionList, UserAllowExclusionList, GroupList, GroupAllowInclusionList, GroupAllow, SpecialList, SpecialAllowInclusionList, SpecialAllow, UN, DN, FilePath, FolderPermission, ComputerName, TYPE_FILE, SpecialMatch, ExplicitMatch, exact)
 
                     End If
                 End If
@@ -1105,10 +1105,10 @@ Partial Public Class BuiltinReports
             Else
 
                 ' The account-list path does not receive exact.
-                If FolderByAccount.Count > 0 Then
-                    AddSIDToListFolderByAccout(UserList, UserAllowInclusionList, UserAllowExclusionList, GroupList, GroupAllowInclusionList, GroupAllow, SpecialList, SpecialAllowInclusionList, SpecialAllow, UN, DN, FilePath, FolderPermission, ComputerName, TYPE_FILE, SpecialMatch, ExplicitMatch)
+                If fb.Count > 0 Then
+                    SearchForSpecificUsersPermissionFromDictionary(UserList, UserAllowInclusionList, UserAllowExclusionList, GroupList, GroupAllowInclusionList, GroupAllow, SpecialList, SpecialAllowInclusionList, SpecialAllow, UN, DN, FilePath, FolderPermission, ComputerName, TYPE_FILE, SpecialMatch, ExplicitMatch)
                 Else
-                    AddSIDToList(UserList, UserAllowInclusionList, UserAllowExclusionList, GroupList, GroupAllowInclusionList, GroupAllow, SpecialList, SpecialAllowInclusionList, SpecialAllow, UN, DN, FilePath, FolderPermission, ComputerName, TYPE_FILE, SpecialMatch, ExplicitMatch, exact)
+                    SearchAllItemsPermissionFromDictionary(UserList, UserAllowInclusionList, UserAllowExclusionList, GroupList, GroupAllowInclusionList, GroupAllow, SpecialList, SpecialAllowInclusionList, SpecialAllow, UN, DN, FilePath, FolderPermission, ComputerName, TYPE_FILE, SpecialMatch, ExplicitMatch, exact)
                 End If
             End If
 
@@ -1117,7 +1117,7 @@ Partial Public Class BuiltinReports
             ' not rethrown, so the caller cannot tell that this file failed.
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "SeperateBasicandSpecialPermFromAceFileListForFile")
         Finally
-            ' These assignments only drop local references. Objects already passed to AddSIDToList
+            ' These assignments only drop local references. Objects already passed to SearchAllItemsPermissionFromDictionary
             ' are not affected, and Boolean locals set to Nothing become False.
             SpecialAllowInclusionList = Nothing
             SpecialList = Nothing
