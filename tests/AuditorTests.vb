@@ -161,6 +161,42 @@ Public Class AuditorTests
     End Sub
 
     <Fact>
+    Public Sub CompareOfTwoFoldersMatchesAccountsAndKeepsOnlyTheNewOnesUnmarked()
+        NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess
+        Dim objData As New DataHandler()
+        objData.GStr_Path = NewDataFolder()
+        objData.CheckDb("Comparison")
+        Dim objReports As New NTFSAuditorDataCom.BuiltinReports()
+        objReports.ErrorLogFileName = objData.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+        objReports.DatabaseName = "NTFSSACR.ark"
+        Dim enFlags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        GetType(NTFSAuditorDataCom.BuiltinReports).GetField("strCompResultTableName", enFlags).SetValue(objReports, "[tblCompare-FolderSecurity]")
+        Dim dtSource As New DataTable
+        Dim dtTarget As New DataTable
+        For Each strColumn As String In {"Host", "Share", "Sub", "Path", "User", "Permissions", "Access", "Inherited", "ApplyTo"}
+            dtSource.Columns.Add(strColumn, GetType(String))
+            dtTarget.Columns.Add(strColumn, GetType(String))
+        Next
+        dtSource.Rows.Add("SRC", "data", "hr", "\\SRC\data", "Everyone", "Read", "Allow", "No", "This folder only")
+        dtTarget.Rows.Add("DST", "data", "hr", "\\DST\data", "Everyone", "Read", "Allow", "No", "This folder only")
+        dtTarget.Rows.Add("DST", "data", "hr", "\\DST\data", "Admins", "Full Control", "Allow", "No", "This folder only")
+
+        GetType(NTFSAuditorDataCom.BuiltinReports).GetMethod("ComparisonTable", enFlags).Invoke(objReports, New Object() {dtSource, dtTarget})
+
+        Dim objConnection As Object = CreateObject("ADODB.Connection")
+        objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objData.DbName("Comparison"))
+        Dim lstRows As New List(Of String)
+        Dim objRecords As Object = objConnection.Execute("Select [Host Name], [User Name], [Change Type] from [tblCompare-FolderSecurity] order by [Host Name], [User Name]")
+        Do Until objRecords.EOF
+            lstRows.Add(objRecords.Fields(0).Value & "|" & objRecords.Fields(1).Value & "|" & objRecords.Fields(2).Value)
+            objRecords.MoveNext()
+        Loop
+        objConnection.Close()
+
+        Assert.Equal(New List(Of String) From {"DST|Admins|", "DST|Everyone|Matched", "SRC|Everyone|Matched"}, lstRows)
+    End Sub
+
+    <Fact>
     Public Sub GridHeaderShowsOnlyTheChosenCriteriaColumns()
         NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess
         Dim objData As New DataHandler()
