@@ -120,10 +120,10 @@ Public Class AuditorTests
         Assert.Equal("This folder and subfolders", objReports.GetApplyTo(1, 1, strFolder))
     End Sub
 
-    Private Shared Function CompareRows(ParamArray arrRows As String()()) As DataTable
+    Private Shared Function CompareRows(ByVal intColumns As Integer, ParamArray arrRows As String()()) As DataTable
         Dim dtRows As New DataTable
-        For Each strColumn As String In {"Folder Path", "Sub-Folders", "User Name", "Access Type", "Inherited", "Permissions", "Apply To"}
-            dtRows.Columns.Add(strColumn, GetType(String))
+        For intColumn As Integer = 1 To intColumns
+            dtRows.Columns.Add("C" & intColumn, GetType(String))
         Next
         For Each arrRow As String() In arrRows
             dtRows.Rows.Add(arrRow)
@@ -131,8 +131,8 @@ Public Class AuditorTests
         Return dtRows
     End Function
 
-    <Fact>
-    Public Sub CompareWithAnExportedReportMarksWhatChanged()
+    ''' <summary>Runs 004's compare step strMethod on the two tables into strTable of the Comparison database CheckDb makes; returns three columns of its rows joined with "|".</summary>
+    Private Shared Function RunCompare(ByVal strMethod As String, ByVal strTableField As String, ByVal strTable As String, ByVal dtFirst As DataTable, ByVal dtSecond As DataTable, ByVal strColumns As String) As List(Of String)
         NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess
         Dim objData As New DataHandler()
         objData.GStr_Path = NewDataFolder()
@@ -141,59 +141,37 @@ Public Class AuditorTests
         objReports.ErrorLogFileName = objData.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
         objReports.DatabaseName = "NTFSSACR.ark"
         Dim enFlags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-        GetType(NTFSAuditorDataCom.BuiltinReports).GetField("MtFKiZ", enFlags).SetValue(objReports, "[tblCompareExportFile-FolderSecurity]")
+        GetType(NTFSAuditorDataCom.BuiltinReports).GetField(strTableField, enFlags).SetValue(objReports, "[" & strTable & "]")
+        GetType(NTFSAuditorDataCom.BuiltinReports).GetMethod(strMethod, enFlags).Invoke(objReports, New Object() {dtFirst, dtSecond})
 
-        Dim dtNow As DataTable = CompareRows({"\\SRV\data", "hr", "Everyone", "Allow", "No", "Read", "This folder only"}, {"\\SRV\data", "hr", "Admins", "Allow", "No", "Full Control", "This folder only"})
-        Dim dtExported As DataTable = CompareRows({"\\SRV\data", "hr", "Everyone", "Allow", "No", "Modify", "This folder only"})
-        GetType(NTFSAuditorDataCom.BuiltinReports).GetMethod("CompareExportAndSharedFolderDataTables", enFlags).Invoke(objReports, New Object() {dtNow, dtExported})
-
+        Dim lstRows As New List(Of String)
         Dim objConnection As Object = CreateObject("ADODB.Connection")
         objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objData.DbName("Comparison"))
-        Dim lstRows As New List(Of String)
-        Dim objRecords As Object = objConnection.Execute("Select [Folder Path], [User Name], [Change Type] from [tblCompareExportFile-FolderSecurity] order by [Folder Path], [User Name]")
+        Dim objRecords As Object = objConnection.Execute("Select " & strColumns & " from [" & strTable & "] order by " & strColumns)
         Do Until objRecords.EOF
             lstRows.Add(objRecords.Fields(0).Value & "|" & objRecords.Fields(1).Value & "|" & objRecords.Fields(2).Value)
             objRecords.MoveNext()
         Loop
         objConnection.Close()
+        Return lstRows
+    End Function
 
-        Assert.Equal(New List(Of String) From {"\\SRV\data(B)|Admins|", "\\SRV\data(B)|Everyone|Modified [Permissions]", "\\SRV\data(C)|Everyone|Modified [Permissions]"}, lstRows)
+    <Fact>
+    Public Sub CompareWithAnExportedReportMarksWhatChanged()
+        Dim dtNow As DataTable = CompareRows(7, {"\\SRV\data", "hr", "Everyone", "Allow", "No", "Read", "This folder only"}, {"\\SRV\data", "hr", "Admins", "Allow", "No", "Full Control", "This folder only"})
+        Dim dtExported As DataTable = CompareRows(7, {"\\SRV\data", "hr", "Everyone", "Allow", "No", "Modify", "This folder only"})
+
+        Assert.Equal(New List(Of String) From {"\\SRV\data(B)|Admins|", "\\SRV\data(B)|Everyone|Modified [Permissions]", "\\SRV\data(C)|Everyone|Modified [Permissions]"},
+                     RunCompare("CompareExportAndSharedFolderDataTables", "MtFKiZ", "tblCompareExportFile-FolderSecurity", dtNow, dtExported, "[Folder Path], [User Name], [Change Type]"))
     End Sub
 
     <Fact>
     Public Sub CompareOfTwoFoldersMatchesAccountsAndKeepsOnlyTheNewOnesUnmarked()
-        NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess
-        Dim objData As New DataHandler()
-        objData.GStr_Path = NewDataFolder()
-        objData.CheckDb("Comparison")
-        Dim objReports As New NTFSAuditorDataCom.BuiltinReports()
-        objReports.ErrorLogFileName = objData.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
-        objReports.DatabaseName = "NTFSSACR.ark"
-        Dim enFlags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-        GetType(NTFSAuditorDataCom.BuiltinReports).GetField("strCompResultTableName", enFlags).SetValue(objReports, "[tblCompare-FolderSecurity]")
-        Dim dtSource As New DataTable
-        Dim dtTarget As New DataTable
-        For Each strColumn As String In {"Host", "Share", "Sub", "Path", "User", "Permissions", "Access", "Inherited", "ApplyTo"}
-            dtSource.Columns.Add(strColumn, GetType(String))
-            dtTarget.Columns.Add(strColumn, GetType(String))
-        Next
-        dtSource.Rows.Add("SRC", "data", "hr", "\\SRC\data", "Everyone", "Read", "Allow", "No", "This folder only")
-        dtTarget.Rows.Add("DST", "data", "hr", "\\DST\data", "Everyone", "Read", "Allow", "No", "This folder only")
-        dtTarget.Rows.Add("DST", "data", "hr", "\\DST\data", "Admins", "Full Control", "Allow", "No", "This folder only")
+        Dim dtSource As DataTable = CompareRows(9, {"SRC", "data", "hr", "\\SRC\data", "Everyone", "Read", "Allow", "No", "This folder only"})
+        Dim dtTarget As DataTable = CompareRows(9, {"DST", "data", "hr", "\\DST\data", "Everyone", "Read", "Allow", "No", "This folder only"}, {"DST", "data", "hr", "\\DST\data", "Admins", "Full Control", "Allow", "No", "This folder only"})
 
-        GetType(NTFSAuditorDataCom.BuiltinReports).GetMethod("ComparisonTable", enFlags).Invoke(objReports, New Object() {dtSource, dtTarget})
-
-        Dim objConnection As Object = CreateObject("ADODB.Connection")
-        objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objData.DbName("Comparison"))
-        Dim lstRows As New List(Of String)
-        Dim objRecords As Object = objConnection.Execute("Select [Host Name], [User Name], [Change Type] from [tblCompare-FolderSecurity] order by [Host Name], [User Name]")
-        Do Until objRecords.EOF
-            lstRows.Add(objRecords.Fields(0).Value & "|" & objRecords.Fields(1).Value & "|" & objRecords.Fields(2).Value)
-            objRecords.MoveNext()
-        Loop
-        objConnection.Close()
-
-        Assert.Equal(New List(Of String) From {"DST|Admins|", "DST|Everyone|Matched", "SRC|Everyone|Matched"}, lstRows)
+        Assert.Equal(New List(Of String) From {"DST|Admins|", "DST|Everyone|Matched", "SRC|Everyone|Matched"},
+                     RunCompare("ComparisonTable", "strCompResultTableName", "tblCompare-FolderSecurity", dtSource, dtTarget, "[Host Name], [User Name], [Change Type]"))
     End Sub
 
     <Fact>
