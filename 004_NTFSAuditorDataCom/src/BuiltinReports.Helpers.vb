@@ -798,22 +798,27 @@ Partial Public Class BuiltinReports
     End Function
 
     ''' <summary>
-    ''' Writes the row of one account (strAccountKey) of the specific-users effective report: its
-    ''' effective permissions from dicPermissions by the two passes the other effective reports
-    ''' use (inherited allow less inherited deny, added to the explicit allow, less the explicit
-    ''' deny), with the sources it got them from.
+    ''' An account's (strAccountKey) effective permissions from dicPermissions by the two passes the
+    ''' other effective reports use (inherited allow less inherited deny, added to the explicit
+    ''' allow, less the explicit deny).
     ''' </summary>
-    Private Sub EnumerateAllAppliesToUserPermission(ByVal dicPermissions As Dictionary(Of String, String), ByVal strDomainForPermissions As String, ByVal strObjectType As String, ByVal strAccountKey As String, ByVal strDomainName As String, ByVal strServerName As String, ByVal strObjectPath As String, ByVal strInheritedFrom As String, ByVal dicObjectAccessMap As Dictionary(Of String, String), ByVal strAccessLevel As String)
+    Private Function GetEffectivePermissionOfAccount(ByVal dicPermissions As Dictionary(Of String, String), ByVal strAccountKey As String) As String
         Dim strAllow As String = Nothing, strDeny As String = Nothing, strAllowNI As String = Nothing, strDenyNI As String = Nothing
         Dim strFirstPass As String = String.Empty, strEffective As String = String.Empty
-        Dim strAccountName As String = strAccountKey
-        Dim strAccountType As String = String.Empty
         dicPermissions.TryGetValue(strAccountKey & ALLOW, strAllow)
         dicPermissions.TryGetValue(strAccountKey & DENY, strDeny)
         dicPermissions.TryGetValue(strAccountKey & ALLOW & "NI", strAllowNI)
         dicPermissions.TryGetValue(strAccountKey & DENY & "NI", strDenyNI)
         ComputeEffectivePermissions(strAllow, strDeny, strFirstPass)
         ComputeEffectivePermissions(strAllowNI & strFirstPass, strDenyNI, strEffective)
+        Return strEffective
+    End Function
+
+    ''' <summary>Writes the row of one account (strAccountKey) of the specific-users effective report (GetEffectivePermissionOfAccount), with the sources it got them from.</summary>
+    Private Sub EnumerateAllAppliesToUserPermission(ByVal dicPermissions As Dictionary(Of String, String), ByVal strDomainForPermissions As String, ByVal strObjectType As String, ByVal strAccountKey As String, ByVal strDomainName As String, ByVal strServerName As String, ByVal strObjectPath As String, ByVal strInheritedFrom As String, ByVal dicObjectAccessMap As Dictionary(Of String, String), ByVal strAccessLevel As String)
+        Dim strEffective As String = GetEffectivePermissionOfAccount(dicPermissions, strAccountKey)
+        Dim strAccountName As String = strAccountKey
+        Dim strAccountType As String = String.Empty
         Try
             TranslateAccountSid(New System.Security.Principal.SecurityIdentifier(strAccountKey), strServerName, strAccountName, strAccountType)
         Catch ex As Exception
@@ -1423,14 +1428,7 @@ Partial Public Class BuiltinReports
                 End If
             Next
             If lstVia.Count = 0 Then Continue For
-            Dim strAllow As String = Nothing, strDeny As String = Nothing, strAllowNI As String = Nothing, strDenyNI As String = Nothing
-            Dim strFirstPass As String = String.Empty, strEffective As String = String.Empty
-            dictUserPermissions.TryGetValue(strUserSid & ALLOW, strAllow)
-            dictUserPermissions.TryGetValue(strUserSid & DENY, strDeny)
-            dictUserPermissions.TryGetValue(strUserSid & ALLOW & "NI", strAllowNI)
-            dictUserPermissions.TryGetValue(strUserSid & DENY & "NI", strDenyNI)
-            ComputeEffectivePermissions(strAllow, strDeny, strFirstPass)
-            ComputeEffectivePermissions(strAllowNI & strFirstPass, strDenyNI, strEffective)
+            Dim strEffective As String = GetEffectivePermissionOfAccount(dictUserPermissions, strUserSid)
             Dim strAccount As String = strUserSid
             Dim strAccountType As String = String.Empty
             Try
@@ -1505,14 +1503,7 @@ Partial Public Class BuiltinReports
     ''' rights from dicPermissions (two passes as elsewhere) with where they came from.
     ''' </summary>
     Private Sub getAclEFFPermForVulnerability(ByVal dicPermissions As Dictionary(Of String, String), ByVal strObjectName As String, ByVal strAccountSid As String, ByVal strAccountName As String, ByVal strInheritedFrom As String, ByVal strApplyTo As String, ByVal strSources As String, ByVal dicSelectedAcl As Dictionary(Of String, String), ByVal strMainFolder As String)
-        Dim strAllow As String = Nothing, strDeny As String = Nothing, strAllowNI As String = Nothing, strDenyNI As String = Nothing
-        Dim strFirstPass As String = String.Empty, strEffective As String = String.Empty
-        dicPermissions.TryGetValue(strAccountSid & ALLOW, strAllow)
-        dicPermissions.TryGetValue(strAccountSid & DENY, strDeny)
-        dicPermissions.TryGetValue(strAccountSid & ALLOW & "NI", strAllowNI)
-        dicPermissions.TryGetValue(strAccountSid & DENY & "NI", strDenyNI)
-        ComputeEffectivePermissions(strAllow, strDeny, strFirstPass)
-        ComputeEffectivePermissions(strAllowNI & strFirstPass, strDenyNI, strEffective)
+        Dim strEffective As String = GetEffectivePermissionOfAccount(dicPermissions, strAccountSid)
         If String.IsNullOrEmpty(strEffective) Then Exit Sub
         StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, System.IO.Path.GetFileName(GetShareFolderNameFromUNCPath(strShareUNCPath)), strMainFolder, strObjectName, strAccountName, Replace(strEffective, PERM_SEPERATOR, " " & vbCrLf), strInheritedFrom, strApplyTo, String.Empty, ALLOW_ONLY, strSources, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, False, String.Empty)
     End Sub
