@@ -45,6 +45,32 @@ Partial Public Class BuiltinReports
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "ValidateShareFilePermissions")
         End Try
     End Sub
+
+    ''' <summary>The folder twin of ValidateShareFilePermissions: each share folder and the subfolders its
+    ''' level takes in (the whole tree for level 0 with enumeration) must be readable.</summary>
+    Public Sub ValidateShareFolderPermissions(ByVal varShareFoldersList() As Object, ByVal varEnumShareFolderslevel() As Object, ByVal varSubFolderlevelList() As Object, ByVal strTableName1 As String, ByVal strTableName2 As String, ByVal blnHideIdenticalPermissons As Boolean, ByVal varShareDomainList() As Object, ByRef ValidiationStatus As Boolean)
+        Dim lngLevel As Long
+        Try
+            strDecisionTable1 = strTableName1
+            strDecisionTable2 = strTableName2
+            For index As Integer = 0 To varShareFoldersList.GetUpperBound(0) - 1
+                lngLevel = CLng(varSubFolderlevelList(index))
+                If CBool(varEnumShareFolderslevel(index)) And lngLevel = 0 Then lngLevel = Long.MaxValue
+                ValidateFolderLevels(CStr(varShareFoldersList(index)), lngLevel, ValidiationStatus)
+            Next
+        Catch ex As Exception
+            WriteToLog(Err.Number, Err.Description, "Built-in Reports", "ValidateShareFolderPermissions")
+        End Try
+    End Sub
+
+    Private Sub ValidateFolderLevels(ByVal strFolderPath As String, ByVal lngLevel As Long, ByRef ValidiationStatus As Boolean)
+        ValidateFolderPathPermissions(strFolderPath, ValidiationStatus, True)
+        If lngLevel > 0 And blnUserSearchCancel = False And System.IO.Directory.Exists(strFolderPath) Then
+            For Each strSubFolder As String In System.IO.Directory.GetDirectories(strFolderPath)
+                ValidateFolderLevels(strSubFolder, lngLevel - 1, ValidiationStatus)
+            Next
+        End If
+    End Sub
 #End Region
 
 #End Region

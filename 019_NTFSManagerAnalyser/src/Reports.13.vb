@@ -112,9 +112,7 @@ Partial Public Class Reports
                             objSharedFolder.PermissionReportFolderTexboxORG_PowerExport = PermissionReportFolderTexbox_PowerExport
                             objSharedFolder.IsInteractive = "N"
                         End If
-                        ' 004 has no folder validator yet (ValidateShareFilePermissions is its file twin): called
-                        ' late-bound, a missing member ends in ErrorHandler.
-                        CObj(objSharedFolder).ValidateShareFolderPermissions(varSharedFolderName, varSharedFolderStartMonth, varSharedFolderEndMonth, varSharedFolder(0), varSharedFolder(1), blnProcessTypeOption1, varSharedFolderStartYear, ValidationStatus)
+                        objSharedFolder.ValidateShareFolderPermissions(varSharedFolderName, varSharedFolderStartMonth, varSharedFolderEndMonth, varSharedFolder(0), varSharedFolder(1), blnProcessTypeOption1, varSharedFolderStartYear, ValidationStatus)
                     End If
                 ElseIf ObjectType = ObjectTypeEnum.ObjectTypeFiles Then
                     ' File Permission and Accessed Trustee validation is done here
