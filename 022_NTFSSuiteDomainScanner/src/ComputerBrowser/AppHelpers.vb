@@ -71,16 +71,17 @@ Public Module AppHelpers
 
     ''' <summary>
     ''' Visits each row of a scan-profile table of the back end in use (Access file strDatabase, or
-    ''' the SQL Server table under the SCPR prefix); False when the table cannot be read.
+    ''' the SQL Server table under the SCPR prefix); False when the table cannot be read. With
+    ''' blnForDelete the Access rows are opened for onRow to delete.
     ''' </summary>
-    Friend Function ReadProfileTable(ByVal strDatabase As String, ByVal strTable As String, ByVal strSqlPrefix As String, ByVal onRow As Action(Of Object), ByVal strErrorLogFileName As String) As Boolean
+    Friend Function ReadProfileTable(ByVal strDatabase As String, ByVal strTable As String, ByVal strSqlPrefix As String, ByVal onRow As Action(Of Object), ByVal strErrorLogFileName As String, Optional ByVal blnForDelete As Boolean = False) As Boolean
         Dim objConnection As Object = Nothing
         Dim objRecordset As Object = Nothing
         Dim blnOpen As Boolean
         Try
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 blnOpen = mGlob.OpenConnection(objConnection, strDatabase)
-                If blnOpen Then blnOpen = mGlob.OpenRecordSet(objRecordset, "SELECT * FROM [" & strTable & "]", objConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
+                If blnOpen Then blnOpen = mGlob.OpenRecordSet(objRecordset, "SELECT * FROM [" & strTable & "]", objConnection, If(blnForDelete, mGlob.CursorTypeEnum.adOpenDynamic, mGlob.CursorTypeEnum.adOpenForwardOnly), If(blnForDelete, mGlob.LockTypeEnum.adLockOptimistic, mGlob.LockTypeEnum.adLockReadOnly), mGlob.CursorLocationEnum.adUseClient)
             Else
                 blnOpen = mGlob.OpenDBConnectionEx(objConnection, strDatabase)
                 If blnOpen Then blnOpen = mGlob.OpenRecordsetEx(objConnection, objRecordset, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName() & strSqlPrefix & strTable & "]")

@@ -33,37 +33,8 @@ Namespace NTFSSuiteDomainScanner
     ''' caller, so no value goes into the SQL.
     ''' </summary>
     Private Function ReadTable(ByVal strTable As String, ByVal onRow As Action(Of Object), Optional ByVal blnForDelete As Boolean = False) As Boolean
-        Dim objConnection As Object = Nothing
-        Dim objRecordset As Object = Nothing
-        Dim blnMDB As Boolean = (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess)
-        Dim blnOpen As Boolean
-        Try
-            If blnMDB Then
-                blnOpen = mGlob.OpenConnection(objConnection, System.IO.Path.Combine(mAppPath, mGlob.ENTERPRISE_PROFILE_DB_NAME))
-                If blnOpen Then blnOpen = mGlob.OpenRecordSet(objRecordset, "SELECT * FROM [" & strTable & "]", objConnection, If(blnForDelete, mGlob.CursorTypeEnum.adOpenDynamic, mGlob.CursorTypeEnum.adOpenForwardOnly), If(blnForDelete, mGlob.LockTypeEnum.adLockOptimistic, mGlob.LockTypeEnum.adLockReadOnly), mGlob.CursorLocationEnum.adUseClient)
-            Else
-                blnOpen = mGlob.OpenDBConnectionEx(objConnection, ADConnectionManager.GetSQLDBName())
-                If blnOpen Then blnOpen = mGlob.OpenRecordsetEx(objConnection, objRecordset, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName() & mGlob.SCANPROF_COMPUTER & strTable & "]")
-            End If
-            If blnOpen Then
-                Do While Not objRecordset.EOF
-                    onRow(objRecordset)
-                    objRecordset.MoveNext()
-                Loop
-            End If
-        Catch ex As Exception
-            blnOpen = False
-            ComputerBrowser.AppHelpers.WriteToLogFile(mErrorLogFileName, Err.Number, ex.Message, MODULE_NAME, "ReadTable")
-        Finally
-            If blnMDB Then
-                mGlob.CloseRecordset(objRecordset)
-                mGlob.CloseConnection(objConnection)
-            Else
-                mGlob.CloseRecordsetEx(objRecordset)
-                mGlob.CloseDBConnectionEx(objConnection)
-            End If
-        End Try
-        Return blnOpen
+        Dim strDatabase As String = If(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, System.IO.Path.Combine(mAppPath, mGlob.ENTERPRISE_PROFILE_DB_NAME), ADConnectionManager.GetSQLDBName())
+        Return ComputerBrowser.AppHelpers.ReadProfileTable(strDatabase, strTable, mGlob.SCANPROF_COMPUTER, onRow, mErrorLogFileName, blnForDelete)
     End Function
 
     Private Shared Function SameName(ByVal objValue As Object, ByVal strName As String) As Boolean
