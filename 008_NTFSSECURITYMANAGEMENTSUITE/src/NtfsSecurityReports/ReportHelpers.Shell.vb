@@ -91,8 +91,6 @@ Partial Module ReportHelpers
         Dim DCon As Object = CreateObject("ADODB.Connection")
         Dim SrcRS As Object = CreateObject("ADODB.Recordset")
         Dim SrcSQL As String
-        Dim strColumns As String
-        Dim strValues As String
         Try
             If Not OpenConnection(SrcCon, Sm) Then Exit Sub
             If Not OpenConnection(DCon, Dm) Then Exit Sub
@@ -103,20 +101,7 @@ Partial Module ReportHelpers
                 SrcSQL = "Select * from [" & strTable & "]"
                 DCon.Execute("Delete from [" & strTable & "] Where [TaskName] = " & Quotes(TaskName), , 128S)
             End If
-            If OpenRecordSet(SrcRS, SrcSQL, SrcCon, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly) Then
-                Do While Not SrcRS.EOF
-                    strColumns = IIf(ISEmpty(TaskName), "", "[TaskName]")
-                    strValues = IIf(ISEmpty(TaskName), "", Quotes(TaskName))
-                    For i As Integer = 0 To SrcRS.Fields.Count - 1
-                        If SrcRS.Fields(i).Name <> "TaskName" Then
-                            strColumns = strColumns & IIf(strColumns = "", "", ",") & "[" & SrcRS.Fields(i).Name & "]"
-                            strValues = strValues & IIf(strValues = "", "", ",") & Quotes(SrcRS.Fields(i).Value.ToString())
-                        End If
-                    Next
-                    DCon.Execute("Insert into [" & strTable & "](" & strColumns & ") values(" & strValues & ")")
-                    SrcRS.MoveNext()
-                Loop
-            End If
+            If OpenRecordSet(SrcRS, SrcSQL, SrcCon, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly) Then InsertTaskRows(SrcRS, DCon, "[" & strTable & "]", TaskName)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "mGlob", "CopyTaskTableRows")
         Finally
@@ -124,6 +109,27 @@ Partial Module ReportHelpers
             CloseConnection(DCon)
             CloseConnection(SrcCon)
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Inserts each row of SrcRS into strTable (bracketed) of DCon, under TaskName when given in
+    ''' place of the row's own TaskName.
+    ''' </summary>
+    Private Sub InsertTaskRows(ByVal SrcRS As Object, ByVal DCon As Object, ByVal strTable As String, ByVal TaskName As String)
+        Dim strColumns As String
+        Dim strValues As String
+        Do While Not SrcRS.EOF
+            strColumns = IIf(ISEmpty(TaskName), "", "[TaskName]")
+            strValues = IIf(ISEmpty(TaskName), "", Quotes(TaskName))
+            For i As Integer = 0 To SrcRS.Fields.Count - 1
+                If SrcRS.Fields(i).Name <> "TaskName" Then
+                    strColumns = strColumns & IIf(strColumns = "", "", ",") & "[" & SrcRS.Fields(i).Name & "]"
+                    strValues = strValues & IIf(strValues = "", "", ",") & Quotes(SrcRS.Fields(i).Value.ToString())
+                End If
+            Next
+            DCon.Execute("Insert into " & strTable & "(" & strColumns & ") values(" & strValues & ")")
+            SrcRS.MoveNext()
+        Loop
     End Sub
 
     ''' <summary>Access twin of MoveCriteriaInfoOfReportsForTask2: both criteria tables.</summary>
@@ -147,8 +153,6 @@ Partial Module ReportHelpers
         Dim SrcRS As Object = Nothing
         Dim lstTables As New List(Of String) From {"tblFolderPermReportLevelOptions", "tblHostsListForObjectEnum"}
         Dim strTable As String
-        Dim strColumns As String
-        Dim strValues As String
         If blnTafleFstReports Then lstTables.Add("tblAccountsList")
         If blnTblFld_Shrd Then lstTables.Add("tblSharedFoldersList")
         If bltTafleFIdPerSmry Then lstTables.Add("tblFolderPermSpecificLevels")
@@ -164,18 +168,7 @@ Partial Module ReportHelpers
                     DCon.Execute("Delete from " & strTable & " Where [TaskName] = " & Quotes(TaskName), , 128S)
                     If Not mGlob.OpenRecordsetEx(SrcCon, SrcRS, "Select * from " & strTable) Then Continue For
                 End If
-                Do While Not SrcRS.EOF
-                    strColumns = IIf(ISEmpty(TaskName), "", "[TaskName]")
-                    strValues = IIf(ISEmpty(TaskName), "", Quotes(TaskName))
-                    For i As Integer = 0 To SrcRS.Fields.Count - 1
-                        If SrcRS.Fields(i).Name <> "TaskName" Then
-                            strColumns = strColumns & IIf(strColumns = "", "", ",") & "[" & SrcRS.Fields(i).Name & "]"
-                            strValues = strValues & IIf(strValues = "", "", ",") & Quotes(SrcRS.Fields(i).Value.ToString())
-                        End If
-                    Next
-                    DCon.Execute("Insert into " & strTable & "(" & strColumns & ") values(" & strValues & ")")
-                    SrcRS.MoveNext()
-                Loop
+                InsertTaskRows(SrcRS, DCon, strTable, TaskName)
                 CloseRecordsetEx(SrcRS)
                 SrcRS = Nothing
             Next
