@@ -12,17 +12,7 @@ Imports Xunit
 ' by the configuration file the program reads.
 Public Class ChangeAuditorTests
 
-    Private ReadOnly mDataFolder As String
-
-    Public Sub New()
-        Dim strRoot As String = Path.Combine(Path.GetTempPath(), "ChangeAuditorTests-" & Guid.NewGuid().ToString("N"))
-        mDataFolder = Path.Combine(strRoot, "Pelvera NTFS Security Management Suite")
-        Directory.CreateDirectory(Path.Combine(mDataFolder, "Settings"))
-        mGlob.CommonAppDataPath = strRoot
-        mGlob.CommonApplicationPath = Nothing
-        ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = mDataFolder
-        ProductConfiguration.ConfigurationManager.Serialize()
-    End Sub
+    Private ReadOnly mDataFolder As String = NewSuiteDataFolder("ChangeAuditorTests")
 
     ' Alert settings as the main program writes them (EventLogAlertSettings.xml).
     Private Sub WriteAlertSettings(ByVal strSMTPServer As String)

@@ -7,17 +7,7 @@ Imports Xunit
 ' named by the configuration file the program reads (ProductConfiguration under CommonAppDataPath).
 Public Class CommonTests
 
-    Private ReadOnly mDataFolder As String
-
-    Public Sub New()
-        Dim strRoot As String = Path.Combine(Path.GetTempPath(), "CommonTests-" & Guid.NewGuid().ToString("N"))
-        mDataFolder = Path.Combine(strRoot, "Pelvera NTFS Security Management Suite")
-        Directory.CreateDirectory(Path.Combine(mDataFolder, "Settings"))
-        mGlob.CommonAppDataPath = strRoot
-        mGlob.CommonApplicationPath = Nothing
-        ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = mDataFolder
-        ProductConfiguration.ConfigurationManager.Serialize()
-    End Sub
+    Private ReadOnly mDataFolder As String = NewSuiteDataFolder("CommonTests")
 
     <Fact>
     Public Sub DatabaseSettingsWrittenAreReadBackAtStart()

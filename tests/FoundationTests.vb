@@ -102,7 +102,12 @@ Public Class FoundationTests
                                                     Path.Combine(strExport, "mailer.log"), True, 10, objSettings.SMTPServer, objSettings.FromAddress)
     End Function
 
-    Private Shared Function SendReport(ByVal objMailer As Pelvera.DirectoryServices.Mailer) As Boolean
+    ' Sends the report to a local SMTP server answering RCPT with rcptReply; received is what it read.
+    Private Shared Function SendReport(ByVal rcptReply As String, ByRef received As Task(Of String)) As Boolean
+        Dim listener As New TcpListener(IPAddress.Loopback, 0)
+        listener.Start()
+        received = StartSmtpResponder(listener, rcptReply)
+        Dim objMailer As Pelvera.DirectoryServices.Mailer = MailerFromEmailSettings(CType(listener.LocalEndpoint, IPEndPoint).Port)
         objMailer.AddReportHeader("Report Name", "Share Permissions")
         Return objMailer.SendMailInScheduleModeUsingMDB("admin@example.test", "Scheduled report", "The report is attached.", "CSV", False, "SELECT * FROM Shares",
                                                         Path.Combine(Path.GetTempPath(), "reports.mdb"), "", False, Nothing, "", Nothing, Nothing, Nothing, False, Nothing,
@@ -111,10 +116,8 @@ Public Class FoundationTests
 
     <Fact>
     Public Sub Mailer_SendsTheReportToTheServerOfTheEmailSettings()
-        Dim listener As New TcpListener(IPAddress.Loopback, 0)
-        listener.Start()
-        Dim received As Task(Of String) = StartSmtpResponder(listener, "250 OK")
-        Assert.True(SendReport(MailerFromEmailSettings(CType(listener.LocalEndpoint, IPEndPoint).Port)))
+        Dim received As Task(Of String) = Nothing
+        Assert.True(SendReport("250 OK", received))
         Assert.True(received.Wait(30000))
         Assert.Contains("MAIL FROM:<auditor@example.test>", received.Result)
         Assert.Contains("RCPT TO:<admin@example.test>", received.Result)
@@ -123,10 +126,8 @@ Public Class FoundationTests
 
     <Fact>
     Public Sub Mailer_ReportsFailureWhenTheServerRefusesTheRecipient()
-        Dim listener As New TcpListener(IPAddress.Loopback, 0)
-        listener.Start()
-        Dim received As Task(Of String) = StartSmtpResponder(listener, "550 No such user")
-        Assert.False(SendReport(MailerFromEmailSettings(CType(listener.LocalEndpoint, IPEndPoint).Port)))
+        Dim received As Task(Of String) = Nothing
+        Assert.False(SendReport("550 No such user", received))
         Assert.True(received.Wait(30000))
     End Sub
 
