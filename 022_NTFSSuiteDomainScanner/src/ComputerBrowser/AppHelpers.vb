@@ -96,16 +96,21 @@ Public Module AppHelpers
             blnOpen = False
             WriteToLogFile(strErrorLogFileName, Err.Number, ex.Message, "AppHelpers", "ReadProfileTable")
         Finally
-            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-                mGlob.CloseRecordset(objRecordset)
-                mGlob.CloseConnection(objConnection)
-            Else
-                mGlob.CloseRecordsetEx(objRecordset)
-                mGlob.CloseDBConnectionEx(objConnection)
-            End If
+            CloseProfileTable(objRecordset, objConnection)
         End Try
         Return blnOpen
     End Function
+
+    ''' <summary>Closes a recordset and connection opened on the back end in use.</summary>
+    Friend Sub CloseProfileTable(ByRef objRecordset As Object, ByRef objConnection As Object)
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+            mGlob.CloseRecordset(objRecordset)
+            mGlob.CloseConnection(objConnection)
+        Else
+            mGlob.CloseRecordsetEx(objRecordset)
+            mGlob.CloseDBConnectionEx(objConnection)
+        End If
+    End Sub
 
     ''' <summary>The names of the saved user/group scan profiles, each once.</summary>
     Public Function GetUserSavedProfileListFromDB(ByVal strDatabase As String, ByRef lstProfiles As List(Of String), ByVal strErrorLogFileName As String) As Boolean

@@ -216,13 +216,7 @@ Namespace NTFSSuiteDomainScanner
         Catch ex As Exception
             ComputerBrowser.AppHelpers.WriteToLogFile(mErrorLogFileName, Err.Number, ex.Message, MODULE_NAME, "SaveProfile")
         Finally
-            If blnMDB Then
-                mGlob.CloseRecordset(objRecordset)
-                mGlob.CloseConnection(objConnection)
-            Else
-                mGlob.CloseRecordsetEx(objRecordset)
-                mGlob.CloseDBConnectionEx(objConnection)
-            End If
+            ComputerBrowser.AppHelpers.CloseProfileTable(objRecordset, objConnection)
         End Try
         Return blnSaved
     End Function
