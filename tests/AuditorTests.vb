@@ -11,16 +11,6 @@ Public Class AuditorTests
         Return strFolder
     End Function
 
-    Private Shared Function TableNames(ByVal strDbFile As String) As List(Of String)
-        Dim lstNames As New List(Of String)
-        Dim objCatalog As Object = CreateObject("ADOX.Catalog")
-        objCatalog.ActiveConnection = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strDbFile
-        For Each objTable As Object In objCatalog.Tables
-            lstNames.Add(objTable.Name)
-        Next
-        Return lstNames
-    End Function
-
     <Fact>
     Public Sub CheckDbCreatesTheReportsDatabase()
         NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess
