@@ -4,9 +4,10 @@ Imports System.Windows.Forms
 Imports NTFSSecurityManagementSuiteCommon
 Imports Xunit
 
-' 008, the main program's shell: its start (first-run settings, the local database check) and the
-' ribbon's dispatcher. The data folder is a temporary one, named by the configuration file the
-' program reads. The shell's classes are the program's own (Friend), so they are reached by name.
+' 008, the main program's shell: its start (first-run settings, the local database check), the
+' ribbon's dispatcher and the reports pane. The data folder is a temporary one, named by the
+' configuration file the program reads. The shell's classes are the program's own (Friend), so they
+' are reached by name.
 Public Class ShellTests
 
     Private Shared ReadOnly mShell As Reflection.Assembly = Reflection.Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NTFS Security Management Suite.exe"))
@@ -15,17 +16,7 @@ Public Class ShellTests
         Return mShell.GetType("NtfsSecurityReports.StartupModule").GetMethod(strMethod).Invoke(Nothing, objArgs)
     End Function
 
-    Private ReadOnly mDataFolder As String
-
-    Public Sub New()
-        Dim strRoot As String = Path.Combine(Path.GetTempPath(), "ShellTests-" & Guid.NewGuid().ToString("N"))
-        mDataFolder = Path.Combine(strRoot, "Pelvera NTFS Security Management Suite")
-        Directory.CreateDirectory(Path.Combine(mDataFolder, "Settings"))
-        mGlob.CommonAppDataPath = strRoot
-        mGlob.CommonApplicationPath = Nothing
-        ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = mDataFolder
-        ProductConfiguration.ConfigurationManager.Serialize()
-    End Sub
+    Private ReadOnly mDataFolder As String = NewSuiteDataFolder("ShellTests")
 
     <Fact>
     Public Sub FirstRunSettingsAreWrittenAndReadBackAndTheLocalDatabaseIsChecked()
