@@ -4,9 +4,14 @@ Imports Pelvera.NTFSAuditor.DynamicAccessControl
 
 Partial Public Class BuiltinReports
     ''' <summary>
-    ''' Non-blank text in this box is the cancel signal checked throughout the walk.
+    ''' Non-blank text in this box is the cancel signal checked throughout the walk: the
+    ''' PermissionReportCancel box the caller hands over.
     ''' </summary>
-    Private Tboj4Z As System.Windows.Forms.TextBox
+    Private ReadOnly Property Tboj4Z As System.Windows.Forms.TextBox
+        Get
+            Return mtxtPermissionReportCancel
+        End Get
+    End Property
 
     Private nqShBZ As String
     Private fn As Boolean

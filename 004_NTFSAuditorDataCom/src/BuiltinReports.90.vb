@@ -10,7 +10,7 @@ Partial Public Class BuiltinReports
     ''' Example: level 1 and CurrentLevel 3 audit depths 1, 2 and 3, and a call at depth 4 returns
     ''' at once.
     ''' </summary>
-    Private Async Function TraverseDirectoryUptoLevel(ByVal level As Long, ByVal _folderpath As String, ByVal SrNo As Long, ByVal ObjNetworkCred As NetworkCred, ByVal CurrentLevel As Long) As Task
+    Private Async Function TraverseDirectoryUptoLevel(ByVal level As Long, ByVal _folderpath As String, ByVal SrNo As String, ByVal ObjNetworkCred As Boolean, ByVal CurrentLevel As Long) As Task
 
         Dim Str As String = String.Empty
 
@@ -29,11 +29,11 @@ Partial Public Class BuiltinReports
 
             ' This call comes before both Traversal and GetDirectories, so it must stay ahead of
             ' every access to this folder.
-            Call Me.ImpersonationUsingNetworkCredential(Me.RootFolderPath, _folderpath, String.Empty, False, False)
+            Call Me.ShowDetailedProgressTrack(Me.ep, _folderpath, String.Empty, False, False)
 
             ' The root folder itself is never passed to Traversal. Only folders below it produce
             ' permission rows.
-            If Not String.Equals(Me.RootFolderPath, _folderpath, StringComparison.InvariantCultureIgnoreCase) Then
+            If Not String.Equals(Me.ep, _folderpath, StringComparison.InvariantCultureIgnoreCase) Then
                 Await Me.Traversal(SrNo, _folderpath, ObjNetworkCred, Me.AssignedDomainName)
             End If
 
@@ -45,11 +45,11 @@ Partial Public Class BuiltinReports
             ' this call returns, and the caller's loop then carries on with the next sibling.
             StrArray = Directory.GetDirectories(_folderpath)
 
-            ' Any non-blank text in the stop box counts as a stop request. Setting _IsFilesDeleted
+            ' Any non-blank text in the stop box counts as a stop request. Setting fsTfN
             ' makes every caller still in its loop return before starting its next child, so the
             ' whole walk unwinds.
-            If Me.StopRequestTextBox IsNot Nothing AndAlso Not String.IsNullOrEmpty(Me.StopRequestTextBox.Text.Trim()) Then
-                _IsFilesDeleted = True
+            If Me.Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Me.Tboj4Z.Text.Trim()) Then
+                fsTfN = True
                 Exit Function
             End If
 
@@ -91,7 +91,7 @@ Partial Public Class BuiltinReports
 
                     ' The flag is checked again here because a nested call may have set it while
                     ' handling an earlier sibling.
-                    If _IsFilesDeleted Then
+                    If fsTfN Then
 
                         Exit Function
 
@@ -124,11 +124,11 @@ Partial Public Class BuiltinReports
                         ErroDetails = String.Empty
                         ExcelErrdetail = String.Empty
                         HtmlErrDetail = String.Empty
-                        GetErrorDetailsForSaving(False, RootFolderPath, Str, ErroDetails, ExcelErrdetail, HtmlErrDetail)
+                        GetErrorDetailsForSaving(False, ep, Str, ErroDetails, ExcelErrdetail, HtmlErrDetail)
 
                         ' Shortening only runs when BackEndDatabase compares equal both to Access
                         ' and to Nothing.
-                        If ADConnectionManager.BackEndDatabase = BackEndDatabaseTypes.Access AndAlso ADConnectionManager.BackEndDatabase = Nothing Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess AndAlso ADConnectionManager.BackEndDatabase = Nothing Then
                             ' The long-path message is cut down to its first sentence before it
                             ' goes into the row text.
                             If ErrorString = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
@@ -159,7 +159,7 @@ Partial Public Class BuiltinReports
                         ' same three texts also go to the logger table below.
                         Call StoreFolderProperties(Me.MainTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", True)
 
-                        Call AddNewLoggerRows(Me.BuiltinReportMultiThreadLoggerTableName, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                        Call StoreBasicFileSecurity(Me.MtFKiZ, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
                     End If
 
@@ -191,11 +191,11 @@ ContinueLabel:
                 ErroDetails = String.Empty
                 ExcelErrdetail = String.Empty
                 HtmlErrDetail = String.Empty
-                GetErrorDetailsForSaving(False, RootFolderPath, _folderpath, ErroDetails, ExcelErrdetail, HtmlErrDetail)
+                GetErrorDetailsForSaving(False, ep, _folderpath, ErroDetails, ExcelErrdetail, HtmlErrDetail)
 
                 ' Same rules as in the loop: the long-path message is shortened, details of 240
                 ' characters or more are cut to 200, and a path of 240 or more is cut to 170.
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseTypes.Access AndAlso ADConnectionManager.BackEndDatabase = Nothing Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess AndAlso ADConnectionManager.BackEndDatabase = Nothing Then
                     If ErrorString = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
 
                         ErrorString = "The specified path, file name, or both are too long."
@@ -216,7 +216,7 @@ ContinueLabel:
                 End If
 
                 Call StoreFolderProperties(Me.MainTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", True)
-                Call AddNewLoggerRows(Me.BuiltinReportMultiThreadLoggerTableName, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                Call StoreBasicFileSecurity(Me.MtFKiZ, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
 
@@ -229,7 +229,7 @@ ContinueLabel:
     ''' the walk can reach that depth. Example: with level 1 and CurrentLevel 3, depths 1 and 2 are
     ''' listed and depth 3 is audited. Calls at depth 4 return at once.
     ''' </summary>
-    Private Async Function TraverseDirectoryExactLevelBR(ByVal level As Long, ByVal _folderpath As String, ByVal SrNo As Long, ByVal ObjNetworkCred As NetworkCred, ByVal CurrentLevel As Long) As Task
+    Private Async Function TraverseDirectoryExactLevelBR(ByVal level As Long, ByVal _folderpath As String, ByVal SrNo As String, ByVal ObjNetworkCred As Boolean, ByVal CurrentLevel As Long) As Task
 
         Dim Str As String = String.Empty
 
@@ -248,9 +248,9 @@ ContinueLabel:
             ' listed without this call.
             If level = CurrentLevel Then
 
-                Call Me.ImpersonationUsingNetworkCredential(Me.RootFolderPath, _folderpath, String.Empty, False, False)
+                Call Me.ShowDetailedProgressTrack(Me.ep, _folderpath, String.Empty, False, False)
 
-                If Not String.Equals(Me.RootFolderPath, _folderpath, StringComparison.InvariantCultureIgnoreCase) Then
+                If Not String.Equals(Me.ep, _folderpath, StringComparison.InvariantCultureIgnoreCase) Then
                     Await Me.Traversal(SrNo, _folderpath, ObjNetworkCred, Me.AssignedDomainName)
                 End If
 
@@ -263,8 +263,8 @@ ContinueLabel:
 
             ' The stop request works as in TraverseDirectoryUptoLevel: a non-blank stop box sets
             ' the flag, and every caller returns before its next child.
-            If Me.StopRequestTextBox IsNot Nothing AndAlso Not String.IsNullOrEmpty(Me.StopRequestTextBox.Text.Trim()) Then
-                _IsFilesDeleted = True
+            If Me.Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Me.Tboj4Z.Text.Trim()) Then
+                fsTfN = True
                 Exit Function
             End If
 
@@ -298,7 +298,7 @@ ContinueLabel:
                         End If
                     End If
 
-                    If _IsFilesDeleted Then
+                    If fsTfN Then
 
                         Exit Function
 
@@ -329,9 +329,9 @@ ContinueLabel:
                         ErroDetails = String.Empty
                         ExcelErrdetail = String.Empty
                         HtmlErrDetail = String.Empty
-                        GetErrorDetailsForSaving(False, RootFolderPath, Str, ErroDetails, ExcelErrdetail, HtmlErrDetail)
+                        GetErrorDetailsForSaving(False, ep, Str, ErroDetails, ExcelErrdetail, HtmlErrDetail)
 
-                        If ADConnectionManager.BackEndDatabase = BackEndDatabaseTypes.Access AndAlso ADConnectionManager.BackEndDatabase = Nothing Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess AndAlso ADConnectionManager.BackEndDatabase = Nothing Then
                             If ErrorString = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
 
                                 ErrorString = "The specified path, file name, or both are too long."
@@ -352,7 +352,7 @@ ContinueLabel:
                         End If
 
                         Call StoreFolderProperties(Me.MainTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", True)
-                        Call AddNewLoggerRows(Me.BuiltinReportMultiThreadLoggerTableName, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                        Call StoreBasicFileSecurity(Me.MtFKiZ, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
                     End If
 
@@ -381,9 +381,9 @@ ContinueLabel:
                 ErroDetails = String.Empty
                 ExcelErrdetail = String.Empty
                 HtmlErrDetail = String.Empty
-                GetErrorDetailsForSaving(False, RootFolderPath, _folderpath, ErroDetails, ExcelErrdetail, HtmlErrDetail)
+                GetErrorDetailsForSaving(False, ep, _folderpath, ErroDetails, ExcelErrdetail, HtmlErrDetail)
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseTypes.Access AndAlso ADConnectionManager.BackEndDatabase = Nothing Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess AndAlso ADConnectionManager.BackEndDatabase = Nothing Then
                     If ErrorString = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
 
                         ErrorString = "The specified path, file name, or both are too long."
@@ -404,7 +404,7 @@ ContinueLabel:
                 End If
 
                 Call StoreFolderProperties(Me.MainTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", True)
-                Call AddNewLoggerRows(Me.BuiltinReportMultiThreadLoggerTableName, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                Call StoreBasicFileSecurity(Me.MtFKiZ, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
 
@@ -418,7 +418,7 @@ ContinueLabel:
     ''' down to the leaves. Example: level 1 and CurrentLevel 2 list depths 1 and 2 and audit depth
     ''' 3 and everything below it.
     ''' </summary>
-    Private Async Function TraverseDirectoryAfterLevelBR(ByVal level As Long, ByVal _folderpath As String, ByVal SrNo As Long, ByVal ObjNetworkCred As NetworkCred, ByVal CurrentLevel As Long) As Task
+    Private Async Function TraverseDirectoryAfterLevelBR(ByVal level As Long, ByVal _folderpath As String, ByVal SrNo As String, ByVal ObjNetworkCred As Boolean, ByVal CurrentLevel As Long) As Task
 
         Dim Str As String = String.Empty
 
@@ -432,9 +432,9 @@ ContinueLabel:
 
                 ' Impersonation only happens for audited folders. GetDirectories at depths up to
                 ' CurrentLevel runs without this call.
-                Call Me.ImpersonationUsingNetworkCredential(Me.RootFolderPath, _folderpath, String.Empty, False, False)
+                Call Me.ShowDetailedProgressTrack(Me.ep, _folderpath, String.Empty, False, False)
 
-                If Not String.Equals(Me.RootFolderPath, _folderpath, StringComparison.InvariantCultureIgnoreCase) Then
+                If Not String.Equals(Me.ep, _folderpath, StringComparison.InvariantCultureIgnoreCase) Then
                     Await Me.Traversal(SrNo, _folderpath, ObjNetworkCred, Me.AssignedDomainName)
                 End If
 
@@ -447,8 +447,8 @@ ContinueLabel:
             ' Every level is listed, even those not audited, so the audited depth can be reached.
             StrArray = Directory.GetDirectories(_folderpath)
 
-            If Me.StopRequestTextBox IsNot Nothing AndAlso Not String.IsNullOrEmpty(Me.StopRequestTextBox.Text.Trim()) Then
-                _IsFilesDeleted = True
+            If Me.Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Me.Tboj4Z.Text.Trim()) Then
+                fsTfN = True
                 Exit Function
             End If
 
@@ -483,7 +483,7 @@ ContinueLabel:
                         End If
                     End If
 
-                    If _IsFilesDeleted Then
+                    If fsTfN Then
 
                         Exit Function
 
@@ -514,9 +514,9 @@ ContinueLabel:
                         ErroDetails = String.Empty
                         ExcelErrdetail = String.Empty
                         HtmlErrDetail = String.Empty
-                        GetErrorDetailsForSaving(False, RootFolderPath, Str, ErroDetails, ExcelErrdetail, HtmlErrDetail)
+                        GetErrorDetailsForSaving(False, ep, Str, ErroDetails, ExcelErrdetail, HtmlErrDetail)
 
-                        If ADConnectionManager.BackEndDatabase = BackEndDatabaseTypes.Access AndAlso ADConnectionManager.BackEndDatabase = Nothing Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess AndAlso ADConnectionManager.BackEndDatabase = Nothing Then
                             If ErrorString = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
 
                                 ErrorString = "The specified path, file name, or both are too long."
@@ -537,7 +537,7 @@ ContinueLabel:
                         End If
 
                         Call StoreFolderProperties(Me.MainTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", True)
-                        Call AddNewLoggerRows(Me.BuiltinReportMultiThreadLoggerTableName, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                        Call StoreBasicFileSecurity(Me.MtFKiZ, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
                     End If
 
@@ -565,9 +565,9 @@ ContinueLabel:
                 ErroDetails = String.Empty
                 ExcelErrdetail = String.Empty
                 HtmlErrDetail = String.Empty
-                GetErrorDetailsForSaving(False, RootFolderPath, _folderpath, ErroDetails, ExcelErrdetail, HtmlErrDetail)
+                GetErrorDetailsForSaving(False, ep, _folderpath, ErroDetails, ExcelErrdetail, HtmlErrDetail)
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseTypes.Access AndAlso ADConnectionManager.BackEndDatabase = Nothing Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess AndAlso ADConnectionManager.BackEndDatabase = Nothing Then
                     If ErrorString = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
 
                         ErrorString = "The specified path, file name, or both are too long."
@@ -588,7 +588,7 @@ ContinueLabel:
                 End If
 
                 Call StoreFolderProperties(Me.MainTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", True)
-                Call AddNewLoggerRows(Me.BuiltinReportMultiThreadLoggerTableName, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                Call StoreBasicFileSecurity(Me.MtFKiZ, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
 

@@ -15,20 +15,20 @@ Partial Public Class BuiltinReports
             ' A folder with no subfolders is a leaf. Only leaves are sent for permission
             ' processing in this mode.
             If dir.Count = 0 Then
-                DisplayPermission(RootFolderPath, strFolderPath, String.Empty, False, False)
+                ShowDetailedProgressTrack(ep, strFolderPath, String.Empty, False, False)
                 ' The root is not queued because GetListedSubFilePermissions adds root
                 ' permissions itself before any traversal starts. The leaf is queued with
                 ' AssignedDomainName, not strDomainName.
-                If Not String.Equals(RootFolderPath, strFolderPath, StringComparison.InvariantCultureIgnoreCase) Then
+                If Not String.Equals(ep, strFolderPath, StringComparison.InvariantCultureIgnoreCase) Then
                     Await Traversal(strServerName, strFolderPath, blnHidePerm, AssignedDomainName)
                 End If
             End If
             ' Search text stops the descent here, after this folder's own leaf check.
-            ' IsApplySearch stays set, so the loops in the calling levels also exit at their
+            ' fsTfN stays set, so the loops in the calling levels also exit at their
             ' next subfolder.
-            If Not SearchInput Is Nothing Then
-                If Not String.IsNullOrEmpty(SearchInput.Text.Trim()) Then
-                    IsApplySearch = True
+            If Not Tboj4Z Is Nothing Then
+                If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
+                    fsTfN = True
                     Return
                 End If
             End If
@@ -66,7 +66,7 @@ Partial Public Class BuiltinReports
                             End If
                         End If
 
-                        If Not IsApplySearch Then
+                        If Not fsTfN Then
 
                             Await TraverseDirectoryLeafNodeLevelBR(lngCurrentLevel + 1, s1, strServerName, blnHidePerm, strDomainName)
                         Else
@@ -89,9 +89,9 @@ Partial Public Class BuiltinReports
                             Dim strExceptionSourceName As String = String.Empty
 
 
-                            GetErrorDetailsForSaving(False, RootFolderPath, s1, strFullExceptionMessage, strMessage, strExceptionSourceName)
+                            GetErrorDetailsForSaving(False, ep, s1, strFullExceptionMessage, strMessage, strExceptionSourceName)
                             'If Connection string is Access then
-                            If ADConnectionManager.BackEndDatabase = DBSelection.Access AndAlso ADConnectionManager.BackEndDatabase = DBSelection.Access Then
+                            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess AndAlso ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                 ' Only this exact long-path message is shortened, to its first
                                 ' sentence. Any other wording passes through unchanged.
                                 If (strErrDesc = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters.") Then
@@ -114,7 +114,7 @@ Partial Public Class BuiltinReports
                                 End If
                             End If
                             StoreFolderProperties(MainTable, strServerName, strFullExceptionMessage & " <" & strErrDesc & "> ", strExceptionSourceName & " <" & strErrDesc & "> ", s1 & " <" & strErrDesc & "> ", "", "", "", True)
-                            SaveExceptionDetails(DatabaseConnectionString, strServerName, strFullExceptionMessage & " <" & strErrDesc & "> ", strExceptionSourceName & " <" & strErrDesc & "> ", s1 & " <" & strErrDesc & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                            StoreBasicFileSecurity(MtFKiZ, strServerName, strFullExceptionMessage & " <" & strErrDesc & "> ", strExceptionSourceName & " <" & strErrDesc & "> ", s1 & " <" & strErrDesc & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
                         End If
                     End If
 NextRecord:
@@ -133,8 +133,8 @@ NextRecord:
                 Dim strMessage As String = String.Empty
                 Dim strExceptionSourceName As String = String.Empty
 
-                GetErrorDetailsForSaving(False, RootFolderPath, strFolderPath, strFullExceptionMessage, strMessage, strExceptionSourceName)
-                If ADConnectionManager.BackEndDatabase = DBSelection.Access AndAlso ADConnectionManager.BackEndDatabase = DBSelection.Access Then
+                GetErrorDetailsForSaving(False, ep, strFolderPath, strFullExceptionMessage, strMessage, strExceptionSourceName)
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess AndAlso ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If (strErrorDescription = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters.") Then
                         strErrorDescription = "The specified path, file name, or both are too long."
                     End If
@@ -151,7 +151,7 @@ NextRecord:
                 End If
 
                 StoreFolderProperties(MainTable, strServerName, strFullExceptionMessage & " <" & strErrorDescription & "> ", strExceptionSourceName & " <" & strErrorDescription & "> ", strFolderPath & " <" & strErrorDescription & "> ", "", "", "", True)
-                SaveExceptionDetails(DatabaseConnectionString, strServerName, strFullExceptionMessage & " <" & strErrorDescription & "> ", strExceptionSourceName & " <" & strErrorDescription & "> ", strFolderPath & " <" & strErrorDescription & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                StoreBasicFileSecurity(MtFKiZ, strServerName, strFullExceptionMessage & " <" & strErrorDescription & "> ", strExceptionSourceName & " <" & strErrorDescription & "> ", strFolderPath & " <" & strErrorDescription & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
             End If
         End Try
     End Function
@@ -162,18 +162,18 @@ NextRecord:
         Dim i As Integer
         Dim strServerName As String = String.Empty
         Try
-            SharePath = strShare
-            DatabaseConnectionString = strDatabaseConnectionString
+            MainTable = strShare
+            MtFKiZ = strDatabaseConnectionString
             DatabaseName = "NTFSSABR.ark"
-            AllDomainDCInfo = New Generic.Dictionary(Of String, DomainDCInfo)()
+            gf = New Generic.Dictionary(Of String, DomainDCInfo)()
             ' The folder, mode, level and domain arrays are read in parallel by the same
             ' index. Each must have an element for every processed i. CollArr(i) is passed on
             ' as the folder's domain name.
             For i = 0 To arrFolders.GetUpperBound(0) - 1
                 ' Group and member collections are reset per folder, so each folder's member
                 ' details are saved from its own collection.
-                GroupsCollection.Clear()
-                MembersCollection.Clear()
+                gg.Clear()
+                gh.Clear()
                 IsCollectionUpdated = False
                 IncludeUpto = arrIncludeUpto(i)
                 IncludeAfter = arrIncludeAfter(i)
@@ -191,7 +191,7 @@ NextRecord:
         Finally
             ' The domain controller cache lives for one call. It is rebuilt at the start and
             ' emptied here even after an error.
-            AllDomainDCInfo.Clear()
+            gf.Clear()
         End Try
 
     End Function
@@ -215,7 +215,7 @@ NextRecord:
         Dim strDCServerpassword As String = ""
         Dim bIsHasRights As Boolean = False
         Try
-            RootFolderPath = strFolderPath
+            ep = strFolderPath
             ' The domain controller is looked up only when the domain differs from the
             ' previous folder's domain. AssignedDomainName is overwritten on the next line, so
             ' the comparison has to come first.
@@ -229,12 +229,12 @@ NextRecord:
                 GetDomainControllerInfo(strDomainName, objDomainController, strDCServerName, strDCServerUserName, strDCServerpassword, bIsHasRights)
                 If strDCServerName = "" Then
                     WriteToLog(0, "Unable to find domain controller for " & strDomainName & " .The reported information may be incorrect", "Built-in Reports", "GetListedSubFilePermissions")
-                ElseIf Not AllDomainDCInfo.ContainsKey(strDomainName.ToUpper()) Then
-                    AllDomainDCInfo.Add(strDomainName.ToUpper(), New DomainDCInfo With {.DCName = strDCServerName, .DomainName = strDomainName, .UserName = strDCServerUserName, .Password = strDCServerpassword, .IsHasRights = bIsHasRights})
+                ElseIf Not gf.ContainsKey(strDomainName.ToUpper()) Then
+                    gf.Add(strDomainName.ToUpper(), New DomainDCInfo With {.DCName = strDCServerName, .DomainName = strDomainName, .UserName = strDCServerUserName, .Password = strDCServerpassword, .IsHasRights = bIsHasRights})
                 End If
             End If
-            DisplayPermission(RootFolderPath, RootFolderPath, "", False, False)
-            AddRootFolderPermissions(strServerName, RootFolderPath, blnHidePerm, strDomainName)
+            ShowDetailedProgressTrack(ep, ep, "", False, False)
+            GetFileObjectPermission(strServerName, ep, blnHidePerm, strDomainName)
             ' The blocks must exist before any traversal, because leaf folders are sent into
             ' the first block as they are found.
             CreateDataflowBlocks()
@@ -243,33 +243,33 @@ NextRecord:
             ' reported. A nonzero level count selects a level mode even when
             ' blnIncludeSubFolders is False.
             If blnIncludeSubFolders And lngNumSubFolderLevels = 0 And Not IncludeLeaf Then
-                Await TraverseDirectoryWithFile(RootFolderPath, strServerName, blnHidePerm, strDomainName)
+                Await TraverseDirectoryWithFile(ep, strServerName, blnHidePerm, strDomainName)
             ElseIf Not lngNumSubFolderLevels = 0 Or IncludeLeaf Then
                 ' Only one mode runs, in this priority: up to, only on, after, then leaf.
                 ' Report210 uses the owner variants of each.
                 If IncludeUpto Then
                     If ReportName = "Report210" Then
-                        Await TraverseDirectoryForOwnerUptoLevels(0, RootFolderPath, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
+                        Await TraverseDirectoryForOwnerUptoLevels(0, ep, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
                     Else
-                        Await TraverseDirectoryWithFileUptoLevels(0, RootFolderPath, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
+                        Await TraverseDirectoryWithFileUptoLevels(0, ep, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
                     End If
                 ElseIf IncludeOnlyon Then
                     If ReportName = "Report210" Then
-                        Await TraverseDirectoryForOwnerOnlyLevels(0, RootFolderPath, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
+                        Await TraverseDirectoryForOwnerOnlyLevels(0, ep, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
                     Else
-                        Await TraverseDirectoryWithFileOnlyLevels(0, RootFolderPath, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
+                        Await TraverseDirectoryWithFileOnlyLevels(0, ep, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
                     End If
                 ElseIf IncludeAfter Then
                     If ReportName = "Report210" Then
-                        Await TraverseDirectoryForOwnerAfterLevels(0, RootFolderPath, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
+                        Await TraverseDirectoryForOwnerAfterLevels(0, ep, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
                     Else
-                        Await TraverseDirectoryWithFileAfterLevels(0, RootFolderPath, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
+                        Await TraverseDirectoryWithFileAfterLevels(0, ep, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
                     End If
                 ElseIf IncludeLeaf Then
                     If ReportName = "Report210" Then
-                        Await TraverseDirectoryForOwnerLeafLevels(0, RootFolderPath, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
+                        Await TraverseDirectoryForOwnerLeafLevels(0, ep, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
                     Else
-                        Await TraverseDirectoryWithFileLeafLevels(0, RootFolderPath, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
+                        Await TraverseDirectoryWithFileLeafLevels(0, ep, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
                     End If
                 End If
             End If
@@ -278,10 +278,10 @@ NextRecord:
             ' item sent after this point is declined.
             Await FileWaitAsync()
             If IncludeMember Then
-                SaveMemberDetails(DatabaseConnectionString)
+                GetListedMemberInformation(MtFKiZ)
             End If
             If IncludeMembership Then
-                SaveMembershipDetails(DatabaseConnectionString)
+                GetListedMemberShipInformation(MtFKiZ)
             End If
         Catch ex As Exception
             If Err.Number = 5 Then
@@ -296,7 +296,7 @@ NextRecord:
     Private Async Function Traversal(ByVal ServerName As String, ByVal FolderName As String, ByVal blnHidePerm As Boolean, ByVal DomainName As String) As Task
 
         Try
-            Dim tempData As New TraversalHelper.TraversalQueue.TraversalData
+            Dim tempData As New FolderPipeline.FolderWorkItem
             tempData.blnHidePerm = blnHidePerm
             tempData.ServerName = ServerName
             tempData.DomainName = DomainName
@@ -304,7 +304,7 @@ NextRecord:
             ' SendAsync finishes when the first block accepts or declines the item. If that
             ' block has a bounded capacity, traversal waits for room. The returned Boolean is
             ' not checked.
-            Await dataflowBuiltInReportsFirstBlock.SendAsync(tempData)
+            Await mbufStage1.SendAsync(tempData)
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "Traversal")
 
@@ -313,10 +313,10 @@ NextRecord:
     End Function
 
     Private Async Function FileWaitAsync() As Task
-        dataflowBuiltInReportsFirstBlock.Complete()
+        mbufStage1.Complete()
         Dim arrTasks(1) As Task
-        arrTasks(0) = dataflowBuiltInReportsFirstBlock.Completion
-        arrTasks(1) = dataflowBuiltInReportsLastBlock.Completion
+        arrTasks(0) = mbufStage1.Completion
+        arrTasks(1) = mactStage1.Completion
         ' ConfigureAwait(False) lets the caller's remaining code, including the saves in
         ' GetListedSubFilePermissions, resume on a thread-pool thread rather than the calling
         ' context.

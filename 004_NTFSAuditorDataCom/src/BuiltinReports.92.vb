@@ -19,8 +19,8 @@ Partial Public Class BuiltinReports
     ''' </summary>
     Private Async Function TraverseDirectoryWithFile(ByVal path As String, _
                                           ByVal Reportname As String, _
-                                          ByVal ExportType As Integer, _
-                                          ByVal bw As BackgroundWorker) As Task
+                                          ByVal ExportType As Boolean, 
+                                          ByVal bw As String) As Task
         If Not String.IsNullOrEmpty((Tboj4Z.Text.Trim)) Then
             Me.fsTfN = True
             Exit Function
@@ -43,7 +43,7 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(fileObj) Then
                             If Not Me.fsTfN Then
                                 ShowDetailedProgressTrack(ep, fileObj, "", False, False)
-                                Await TraversalFileAsync(Reportname, fileObj, ExportType, bw)
+                                Await Traversal(Reportname, fileObj, ExportType, bw)
                             End If
                         End If
 
@@ -107,7 +107,7 @@ Partial Public Class BuiltinReports
                         ' of anything found beneath it.
                         ShowDetailedProgressTrack(ep, folderObj, "", False, False)
 
-                        Await TraversalFileAsync(Reportname, folderObj, ExportType, bw)
+                        Await Traversal(Reportname, folderObj, ExportType, bw)
 
                         ' Calls are awaited one at a time. An exception while listing or
                         ' processing a subfolder's contents is caught by the nested call's own
@@ -133,7 +133,7 @@ NextFolder:
                 Dim ErrorFile As String = String.Empty
                 Dim ErrorProperty As String = String.Empty
                 GetErrorDetailsForSaving(False, ep, path, ErrorFolder, ErrorFile, ErrorProperty)
-                If ADConnectionManager.BackEndDatabase = BackEnd.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' For the Access back end, the long-path message is cut to its first sentence
                     ' before being stored.
                     If Exception = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
@@ -157,8 +157,8 @@ NextFolder:
 
                 ' Each of the three text columns gets the message appended, as in "C:\Data <Access
                 ' is denied.> ". The row is written to both MainTable and MtFKiZ.
-                mf(MainTable, Reportname, ErrorFolder + " " + "<" + Exception + "> ", ErrorProperty + " " + "<" + Exception + "> ", "", ErrorFile + " " + "<" + Exception + "> ", "", True)
-                mh(MtFKiZ, Reportname, ErrorFolder + " " + "<" + Exception + "> ", ErrorProperty + " " + "<" + Exception + "> ", ErrorFile + " " + "<" + Exception + "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                StoreFileProperties(MainTable, Reportname, ErrorFolder + " " + "<" + Exception + "> ", ErrorProperty + " " + "<" + Exception + "> ", "", ErrorFile + " " + "<" + Exception + "> ", "", True)
+                StoreBasicFileSecurity(MtFKiZ, Reportname, ErrorFolder + " " + "<" + Exception + "> ", ErrorProperty + " " + "<" + Exception + "> ", ErrorFile + " " + "<" + Exception + "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
         End Try
@@ -169,7 +169,7 @@ NextFolder:
     ''' TotalSubLevels is the depth of Path, and levels is the deepest depth whose files are read.
     ''' Files are processed only while TotalSubLevels &lt;= levels.
     ''' </summary>
-    Private Async Function TraverseDirectoryWithFileUptoLevels(ByVal TotalSubLevels As Long, ByVal Path As String, ByVal ReportName As String, ByVal ExportType As FileReport, ByVal bw As BackgroundWorker, ByVal levels As Long) As Task
+    Private Async Function TraverseDirectoryWithFileUptoLevels(ByVal TotalSubLevels As Long, ByVal Path As String, ByVal ReportName As String, ByVal ExportType As Boolean, ByVal bw As String, ByVal levels As Long) As Task
 
         If Not String.IsNullOrEmpty((Tboj4Z.Text.Trim)) Then
             Me.fsTfN = True
@@ -196,7 +196,7 @@ NextFolder:
                         If Not String.IsNullOrEmpty(JFolder) Then
                             If Not Me.fsTfN Then
                                 ShowDetailedProgressTrack(ep, JFolder, "", False, False)
-                                Await TraversalFileAsync(ReportName, JFolder, ExportType, bw)
+                                Await Traversal(ReportName, JFolder, ExportType, bw)
 
                             End If
                         End If
@@ -252,7 +252,7 @@ NextFolder:
                         ' Processed here at the parent's depth, so a folder one level past the
                         ' limit still gets its own entry.
                         ShowDetailedProgressTrack(ep, FolderObj, "", False, False)
-                        Await TraversalFileAsync(ReportName, FolderObj, ExportType, bw)
+                        Await Traversal(ReportName, FolderObj, ExportType, bw)
 
                         ' Passing TotalSubLevels + 1 is what moves each call toward the early exit
                         ' above.
@@ -276,7 +276,7 @@ NextFolder:
                 GetErrorDetailsForSaving(False, ep, Path, ErrorFolder, ErrorFile, ErrorProperty)
                 ' Same Access-only shortening as in the unlimited walk. Folder and property text
                 ' of 240 characters or more is cut to 200.
-                If ADConnectionManager.BackEndDatabase = BackEnd.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If Exception = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
                         Exception = "The specified path, file name, or both are too long."
                     End If
@@ -294,8 +294,8 @@ NextFolder:
 
                 End If
 
-                mf(MainTable, ReportName, ErrorFolder + " " + "<" + Exception + "> ", ErrorProperty + " " + "<" + Exception + "> ", "", ErrorFile + " " + "<" + Exception + "> ", "", True)
-                mh(MtFKiZ, ReportName, ErrorFolder + " " + "<" + Exception + "> ", ErrorProperty + " " + "<" + Exception + "> ", ErrorFile + " " + "<" + Exception + "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                StoreFileProperties(MainTable, ReportName, ErrorFolder + " " + "<" + Exception + "> ", ErrorProperty + " " + "<" + Exception + "> ", "", ErrorFile + " " + "<" + Exception + "> ", "", True)
+                StoreBasicFileSecurity(MtFKiZ, ReportName, ErrorFolder + " " + "<" + Exception + "> ", ErrorProperty + " " + "<" + Exception + "> ", ErrorFile + " " + "<" + Exception + "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
         End Try
@@ -303,10 +303,10 @@ NextFolder:
 
     End Function
     ''' <summary>
-    ''' Only folders whose CurrentLevel equals fj are reported, together with their files. Other
+    ''' Only folders whose CurrentLevel equals Subfolderlevel are reported, together with their files. Other
     ''' depths are walked through without producing entries.
     ''' </summary>
-    Private Async Function TraverseDirectoryWithFileOnlyLevels(ByVal CurrentLevel As Long, ByVal Path As String, ByVal ReportName As String, ByVal ExportType As FileReport, ByVal bw As BackgroundWorker, ByVal levels As Long) As Task
+    Private Async Function TraverseDirectoryWithFileOnlyLevels(ByVal CurrentLevel As Long, ByVal Path As String, ByVal ReportName As String, ByVal ExportType As Boolean, ByVal bw As String, ByVal levels As Long) As Task
 
         If Not String.IsNullOrEmpty((Tboj4Z.Text.Trim)) Then
             Me.fsTfN = True
@@ -315,11 +315,11 @@ NextFolder:
         If (fn And nqShBZ = "Report210") Or Not (nqShBZ = "Report210") Then
             Try
                 ' At the matching depth the folder itself is processed before its files. Folders
-                ' above or below fj report nothing.
-                If fj = CurrentLevel Then
+                ' above or below Subfolderlevel report nothing.
+                If Subfolderlevel = CurrentLevel Then
                     If Not Me.fsTfN Then
                         ShowDetailedProgressTrack(ep, Path, "", False, False)
-                        Await TraversalFileAsync(ReportName, Path, ExportType, bw)
+                        Await Traversal(ReportName, Path, ExportType, bw)
                     End If
 
                     Dim FileobjectSumColl As String() = Directory.GetFiles(Path)
@@ -333,7 +333,7 @@ NextFolder:
                             If Not String.IsNullOrEmpty(FileObj) Then
                                 If Not Me.fsTfN Then
                                     ShowDetailedProgressTrack(ep, FileObj, "", False, False)
-                                    Await TraversalFileAsync(ReportName, FileObj, ExportType, bw)
+                                    Await Traversal(ReportName, FileObj, ExportType, bw)
                                 End If
                             End If
                         Next
@@ -344,7 +344,7 @@ NextFolder:
             End Try
         End If
         Try
-            ' Subfolders are listed at every depth, including below fj. Only the fj check above
+            ' Subfolders are listed at every depth, including below Subfolderlevel. Only the Subfolderlevel check above
             ' decides whether anything is reported.
             Dim DirectorySumColl As String() = Directory.GetDirectories(Path)
             If DirectorySumColl IsNot Nothing Then
@@ -358,7 +358,7 @@ NextFolder:
 
                     If Not String.IsNullOrEmpty(FolderObj) Then
                         ' A filtered folder is dropped together with everything beneath it, even
-                        ' if deeper folders would sit at depth fj.
+                        ' if deeper folders would sit at depth Subfolderlevel.
                         If (SearchStartStringlist.Count <> 0) Or (SearchEndStringlist.Count <> 0) Then
                             If SearchStartStringlist.Count <> 0 Then
                                 For Each TempSearchItem In Me.SearchStartStringlist
@@ -403,7 +403,7 @@ NextFolder:
                 GetErrorDetailsForSaving(False, ep, Path, ErrorFolder, ErrorFile, ErrorProperty)
                 ' Same Access-only shortening as the other two walks, applied before the error row
                 ' is written.
-                If ADConnectionManager.BackEndDatabase = BackEnd.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If Exception = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
                         Exception = "The specified path, file name, or both are too long."
                     End If
@@ -421,8 +421,8 @@ NextFolder:
 
                 End If
 
-                mf(MainTable, ReportName, ErrorFolder + " " + "<" + Exception + "> ", ErrorProperty + " " + "<" + Exception + "> ", "", ErrorFile + " " + "<" + Exception + "> ", "", True)
-                mh(MtFKiZ, ReportName, ErrorFolder + " " + "<" + Exception + "> ", ErrorProperty + " " + "<" + Exception + "> ", ErrorFile + " " + "<" + Exception + "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                StoreFileProperties(MainTable, ReportName, ErrorFolder + " " + "<" + Exception + "> ", ErrorProperty + " " + "<" + Exception + "> ", "", ErrorFile + " " + "<" + Exception + "> ", "", True)
+                StoreBasicFileSecurity(MtFKiZ, ReportName, ErrorFolder + " " + "<" + Exception + "> ", ErrorProperty + " " + "<" + Exception + "> ", ErrorFile + " " + "<" + Exception + "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
         End Try

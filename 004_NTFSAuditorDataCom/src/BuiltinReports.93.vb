@@ -4,7 +4,7 @@ Imports NTFSSecurityManagementSuiteCommon
 Partial Public Class BuiltinReports
 
     ''' <summary>
-    ''' Records a folder only when its depth equals SelectedLevel, plus its files when IncludeFiles
+    ''' Records a folder only when its depth equals Subfolderlevel, plus its files when fn
     ''' is set. It still recurses into every subfolder below that level, so the whole tree under the
     ''' start folder is walked. Subfolder calls are awaited one at a time, so report rows come out
     ''' in depth-first order.
@@ -12,20 +12,20 @@ Partial Public Class BuiltinReports
     Private Async Function TraverseDirectoryForOwnerOnlyLevels(CurrentLevel As Long, ByVal ParentDirectory As String, targetcomputer As String, sourceFolder As String, currentuser As String, ByVal MaxLevel As Long) As Task
         ' A non-blank stop text ends this call before anything is listed or written. Every
         ' recursive call repeats this check, so a cancel unwinds the whole walk.
-        If Not String.IsNullOrEmpty(StopRequestText.Text.Trim()) Then
-            StopRequested = True
+        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
+            fsTfN = True
             Exit Function
         End If
 
         Try
-            If SelectedLevel = CurrentLevel Then
-                If Not StopRequested Then
-                    Call WriteAccess_Dir(ReportContext, ParentDirectory, "", False, False)
-                    Await TraversalFileAsync(targetcomputer, ParentDirectory, sourceFolder, currentuser)
+            If Subfolderlevel = CurrentLevel Then
+                If Not fsTfN Then
+                    Call ShowDetailedProgressTrack(ep, ParentDirectory, "", False, False)
+                    Await Traversal(targetcomputer, ParentDirectory, sourceFolder, currentuser)
                 End If
                 ' Exit Try leaves only the recording block. The subfolder walk in the second Try
                 ' still runs, and that is how deeper levels are reached.
-                If Not IncludeFiles Then
+                If Not fn Then
                     Exit Try
                 End If
                 ' If listing files fails, the first Catch only logs the error, and the subfolders
@@ -35,14 +35,14 @@ Partial Public Class BuiltinReports
                 If collection1 IsNot Nothing Then
                     For Each readFile In collection1
                         ' A stop request does not break out of this loop. The remaining files are
-                        ' still iterated but skipped by the StopRequested check.
-                        If Not String.IsNullOrEmpty(StopRequestText.Text.Trim()) Then
-                            StopRequested = True
+                        ' still iterated but skipped by the fsTfN check.
+                        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
+                            fsTfN = True
                         End If
                         If String.IsNullOrEmpty(readFile) = False Then
-                            If Not StopRequested Then
-                                Call WriteAccess_Dir(ReportContext, readFile, "", False, False)
-                                Await TraversalFileAsync(targetcomputer, readFile, sourceFolder, currentuser)
+                            If Not fsTfN Then
+                                Call ShowDetailedProgressTrack(ep, readFile, "", False, False)
+                                Await Traversal(targetcomputer, readFile, sourceFolder, currentuser)
                             End If
                         End If
                     Next
@@ -62,9 +62,9 @@ Partial Public Class BuiltinReports
                     ' This check does not trim the stop text, unlike the entry check. Setting the
                     ' flag here still suppresses writes in the child call, even if that call's
                     ' entry check lets it through.
-                    If StopRequestText IsNot Nothing Then
-                        If Not String.IsNullOrEmpty(StopRequestText.Text) Then
-                            StopRequested = True
+                    If Tboj4Z IsNot Nothing Then
+                        If Not String.IsNullOrEmpty(Tboj4Z.Text) Then
+                            fsTfN = True
                         End If
                     End If
                     If String.IsNullOrEmpty(subDirs) Then
@@ -126,11 +126,11 @@ Partial Public Class BuiltinReports
 
                 ' Fills tpath1, nc and txpath by reference. They start empty, so a value left
                 ' unfilled produces just the error suffix.
-                Call GetErrorDetailsForSaving(False, ReportContext, ParentDirectory, tpath1, nc, txpath)
+                Call GetErrorDetailsForSaving(False, ep, ParentDirectory, tpath1, nc, txpath)
 
                 ' Text is shortened only for the Access back end. Other back ends receive the full
                 ' values.
-                If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' This is an exact-match test: any other wording of the long-path message is
                     ' stored unchanged.
                     If errorDescription = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
@@ -154,8 +154,8 @@ Partial Public Class BuiltinReports
 
                 ' The same error row goes into both the main table and the duplicates table, so
                 ' the failed folder appears in each.
-                Call Me.GetData_WithDetails(MainTable, targetcomputer, tpath1 + " <" & errorDescription & "> ", txpath + " <" & errorDescription & "> ", "", nc + " <" & errorDescription & "> ", "", True)
-                Call Me.GetData_WithDuplicates(DuplicatesTable, targetcomputer, tpath1 + " <" & errorDescription & "> ", txpath + " <" & errorDescription & "> ", nc + " <" & errorDescription & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                Call Me.StoreFileProperties(MainTable, targetcomputer, tpath1 + " <" & errorDescription & "> ", txpath + " <" & errorDescription & "> ", "", nc + " <" & errorDescription & "> ", "", True)
+                Call Me.StoreBasicFileSecurity(MtFKiZ, targetcomputer, tpath1 + " <" & errorDescription & "> ", txpath + " <" & errorDescription & "> ", nc + " <" & errorDescription & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
 
@@ -164,27 +164,27 @@ Partial Public Class BuiltinReports
     End Function
 
     ''' <summary>
-    ''' Records every folder deeper than SelectedLevel. For example, with SelectedLevel 2, folders
+    ''' Records every folder deeper than Subfolderlevel. For example, with Subfolderlevel 2, folders
     ''' at level 3 and below are written. Shallower levels are walked but not written.
     ''' </summary>
     Private Async Function TraverseDirectoryForOwnerAfterLevels(CurrentLevel As Long, ByVal ParentDirectory As String, targetcomputer As String, sourceFolder As String, currentuser As String, ByVal MaxLevel As Long) As Task
-        If Not String.IsNullOrEmpty(StopRequestText.Text.Trim()) Then
-            StopRequested = True
+        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
+            fsTfN = True
             Exit Function
         End If
 
         Try
             ' Because the test is greater-or-equal, the selected level itself is not recorded.
-            If SelectedLevel >= CurrentLevel Then
+            If Subfolderlevel >= CurrentLevel Then
                 Exit Try
             End If
 
-            If Not StopRequested Then
-                Call WriteAccess_Dir(ReportContext, ParentDirectory, "", False, False)
-                Await TraversalFileAsync(targetcomputer, ParentDirectory, sourceFolder, currentuser)
+            If Not fsTfN Then
+                Call ShowDetailedProgressTrack(ep, ParentDirectory, "", False, False)
+                Await Traversal(targetcomputer, ParentDirectory, sourceFolder, currentuser)
             End If
             ' Exit Try leaves only the recording block. The subfolder walk below still runs.
-            If Not IncludeFiles Then
+            If Not fn Then
                 Exit Try
             End If
 
@@ -192,13 +192,13 @@ Partial Public Class BuiltinReports
             Dim readFile As String = String.Empty
             If collection1 IsNot Nothing Then
                 For Each readFile In collection1
-                    If Not String.IsNullOrEmpty(StopRequestText.Text.Trim()) Then
-                        StopRequested = True
+                    If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
+                        fsTfN = True
                     End If
                     If String.IsNullOrEmpty(readFile) = False Then
-                        If Not StopRequested Then
-                            Call WriteAccess_Dir(ReportContext, readFile, "", False, False)
-                            Await TraversalFileAsync(targetcomputer, readFile, sourceFolder, currentuser)
+                        If Not fsTfN Then
+                            Call ShowDetailedProgressTrack(ep, readFile, "", False, False)
+                            Await Traversal(targetcomputer, readFile, sourceFolder, currentuser)
                         End If
                     End If
                 Next
@@ -213,9 +213,9 @@ Partial Public Class BuiltinReports
                 Dim subDirs As String = String.Empty
 
                 For Each subDirs In subDirectory1
-                    If StopRequestText IsNot Nothing Then
-                        If Not String.IsNullOrEmpty(StopRequestText.Text) Then
-                            StopRequested = True
+                    If Tboj4Z IsNot Nothing Then
+                        If Not String.IsNullOrEmpty(Tboj4Z.Text) Then
+                            fsTfN = True
                         End If
                     End If
                     If String.IsNullOrEmpty(subDirs) Then
@@ -265,9 +265,9 @@ Partial Public Class BuiltinReports
                 Dim nc As String = String.Empty
                 nc = String.Empty
 
-                Call GetErrorDetailsForSaving(False, ReportContext, ParentDirectory, tpath1, nc, txpath)
+                Call GetErrorDetailsForSaving(False, ep, ParentDirectory, tpath1, nc, txpath)
 
-                If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If errorDescription = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
                         errorDescription = "The specified path, file name, or both are too long."
                     End If
@@ -283,8 +283,8 @@ Partial Public Class BuiltinReports
 
                 End If
 
-                Call Me.GetData_WithDetails(MainTable, targetcomputer, tpath1 + " <" & errorDescription & "> ", txpath + " <" & errorDescription & "> ", "", nc + " <" & errorDescription & "> ", "", True)
-                Call Me.GetData_WithDuplicates(DuplicatesTable, targetcomputer, tpath1 + " <" & errorDescription & "> ", txpath + " <" & errorDescription & "> ", nc + " <" & errorDescription & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                Call Me.StoreFileProperties(MainTable, targetcomputer, tpath1 + " <" & errorDescription & "> ", txpath + " <" & errorDescription & "> ", "", nc + " <" & errorDescription & "> ", "", True)
+                Call Me.StoreBasicFileSecurity(MtFKiZ, targetcomputer, tpath1 + " <" & errorDescription & "> ", txpath + " <" & errorDescription & "> ", nc + " <" & errorDescription & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
 
@@ -294,11 +294,11 @@ Partial Public Class BuiltinReports
 
     ''' <summary>
     ''' Records only leaf folders, meaning those whose listing returns no subfolders, together with
-    ''' their files when IncludeFiles is set. Non-leaf folders are walked but never written.
+    ''' their files when fn is set. Non-leaf folders are walked but never written.
     ''' </summary>
     Private Async Function TraverseDirectoryForOwnerLeafLevels(CurrentLevel As Long, ByVal ParentDirectory As String, targetcomputer As String, sourceFolder As String, currentuser As String, ByVal MaxLevel As Long) As Task
-        If Not String.IsNullOrEmpty(StopRequestText.Text.Trim()) Then
-            StopRequested = True
+        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
+            fsTfN = True
             Exit Function
         End If
 
@@ -307,11 +307,11 @@ Partial Public Class BuiltinReports
             ' error is only logged, and the second listing below is still attempted.
             Dim subdirs As String() = Directory.GetDirectories(ParentDirectory)
             If subdirs.Count = 0 Then
-                If Not StopRequested Then
-                    Call WriteAccess_Dir(ReportContext, ParentDirectory, "", False, False)
-                    Await TraversalFileAsync(targetcomputer, ParentDirectory, sourceFolder, currentuser)
+                If Not fsTfN Then
+                    Call ShowDetailedProgressTrack(ep, ParentDirectory, "", False, False)
+                    Await Traversal(targetcomputer, ParentDirectory, sourceFolder, currentuser)
                 End If
-                If Not IncludeFiles Then
+                If Not fn Then
                     Exit Try
                 End If
 
@@ -320,14 +320,14 @@ Partial Public Class BuiltinReports
                 Dim readFile As String = String.Empty
                 If collection1 IsNot Nothing Then
                     For Each readFile In collection1
-                        If Not String.IsNullOrEmpty(StopRequestText.Text.Trim()) Then
-                            StopRequested = True
+                        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
+                            fsTfN = True
                         End If
                         If subdirs.Count = 0 Then
                             If String.IsNullOrEmpty(readFile) = False Then
-                                If Not StopRequested Then
-                                    Call WriteAccess_Dir(ReportContext, readFile, "", False, False)
-                                    Await TraversalFileAsync(targetcomputer, readFile, sourceFolder, currentuser)
+                                If Not fsTfN Then
+                                    Call ShowDetailedProgressTrack(ep, readFile, "", False, False)
+                                    Await Traversal(targetcomputer, readFile, sourceFolder, currentuser)
                                 End If
                             End If
                         End If
@@ -345,9 +345,9 @@ Partial Public Class BuiltinReports
                 Dim subDir As String = String.Empty
 
                 For Each subDir In subDirectory1
-                    If StopRequestText IsNot Nothing Then
-                        If Not String.IsNullOrEmpty(StopRequestText.Text) Then
-                            StopRequested = True
+                    If Tboj4Z IsNot Nothing Then
+                        If Not String.IsNullOrEmpty(Tboj4Z.Text) Then
+                            fsTfN = True
                         End If
                     End If
                     If String.IsNullOrEmpty(subDir) Then
@@ -400,9 +400,9 @@ Partial Public Class BuiltinReports
                 Dim nc As String = String.Empty
                 nc = String.Empty
 
-                Call GetErrorDetailsForSaving(False, ReportContext, ParentDirectory, tpath1, nc, txpath)
+                Call GetErrorDetailsForSaving(False, ep, ParentDirectory, tpath1, nc, txpath)
 
-                If ADConnectionManager.BackEndDatabase = BackEndDB.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If errorDescription = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
                         errorDescription = "The specified path, file name, or both are too long."
                     End If
@@ -418,8 +418,8 @@ Partial Public Class BuiltinReports
 
                 End If
 
-                Call Me.GetData_WithDetails(MainTable, targetcomputer, tpath1 + " <" & errorDescription & "> ", txpath + " <" & errorDescription & "> ", "", nc + " <" & errorDescription & "> ", "", True)
-                Call Me.GetData_WithDuplicates(DuplicatesTable, targetcomputer, tpath1 + " <" & errorDescription & "> ", txpath + " <" & errorDescription & "> ", nc + " <" & errorDescription & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                Call Me.StoreFileProperties(MainTable, targetcomputer, tpath1 + " <" & errorDescription & "> ", txpath + " <" & errorDescription & "> ", "", nc + " <" & errorDescription & "> ", "", True)
+                Call Me.StoreBasicFileSecurity(MtFKiZ, targetcomputer, tpath1 + " <" & errorDescription & "> ", txpath + " <" & errorDescription & "> ", nc + " <" & errorDescription & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
 

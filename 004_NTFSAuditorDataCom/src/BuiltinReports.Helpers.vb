@@ -1356,12 +1356,10 @@ Partial Public Class BuiltinReports
         Next
     End Sub
 
-    ''' <summary>The file permissions report of the shares: every file's permission rows (ProcessDirectoryWithFile).</summary>
+    ''' <summary>The file permissions report of the shares (212, 223, owner 210): the Dataflow file collector GetSharePermissionsForFiles.</summary>
     Public Function GetSharePermisisonsForFiles(ByVal varShareFoldersList As Object(), ByVal varEnumShareFolderslevel As Object(), ByVal varSubFolderlevelList As Object(), ByVal strTableName1 As String, ByVal strTableName2 As String, ByVal blnHideIdenticalPermissons As Boolean, ByVal varShareDomainList As Object(), Optional ByVal varEnumIncludeUptoList As Object() = Nothing, Optional ByVal varEnumIncludeOnlyonList As Object() = Nothing, Optional ByVal varEnumIncludeAfterList As Object() = Nothing, Optional ByVal varEnumIncludeLeafList As Object() = Nothing) As Task
-        Return Task.Run(Sub()
-                            IsSearchReport = False
-                            ForEachReportShare(varShareFoldersList, varEnumShareFolderslevel, varSubFolderlevelList, strTableName1, strTableName2, varShareDomainList, Sub(strShare, strServer, blnSub, strDomain) ProcessDirectoryWithFile(strShare, strServer, blnHideIdenticalPermissons, blnSub, strDomain))
-                        End Sub)
+        IsSearchReport = False
+        Return GetSharePermissionsForFiles(strTableName1, strTableName2, varShareFoldersList, varEnumIncludeUptoList, varEnumIncludeAfterList, varEnumIncludeLeafList, varEnumIncludeOnlyonList, varSubFolderlevelList, varEnumShareFolderslevel, blnHideIdenticalPermissons, varShareDomainList)
     End Function
 
     ''' <summary>

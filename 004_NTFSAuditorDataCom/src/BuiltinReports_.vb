@@ -6,29 +6,29 @@ Partial Public Class BuiltinReports
 
     ''' <summary>
     ''' Walks the tree below path and scans a folder and its files only once SearchLevels is deeper
-    ''' than FileStartLevel. Subfolders are walked at every depth, so shallow levels are passed
+    ''' than Subfolderlevel. Subfolders are walked at every depth, so shallow levels are passed
     ''' through without being scanned.
     ''' </summary>
     Private Async Function TraverseDirectoryWithFileAfterLevels(SearchLevels As Long, path As String, sourceName As String, sACTrustee As String, scanOptions As String, MaxLevels As Long) As Task
 
-        ' Any non-blank text in txtStopRequest ends this call before any work is done. Because
+        ' Any non-blank text in Tboj4Z ends this call before any work is done. Because
         ' every recursive call checks this first, a stop request also ends the walk of deeper
         ' folders.
-        If Not String.IsNullOrEmpty(txtStopRequest.Text.Trim) Then StopRequested = True : Exit Function
+        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) Then fsTfN = True : Exit Function
 
-        ' And binds tighter than Or, so this reads (ShowFiles And Report210) Or not Report210.
-        ' Every other report always scans here, and Report210 scans only when ShowFiles is set.
-        If ShowFiles = True And CurrentReportID = "Report210" Or CurrentReportID <> "Report210" Then
+        ' And binds tighter than Or, so this reads (fn And Report210) Or not Report210.
+        ' Every other report always scans here, and Report210 scans only when fn is set.
+        If fn = True And nqShBZ = "Report210" Or nqShBZ <> "Report210" Then
 
             Try
 
                 ' Exit Try leaves only the scanning block. The subfolder walk below still runs, so
                 ' deeper levels can still reach the start level.
-                If FileStartLevel >= SearchLevels Then Exit Try
+                If Subfolderlevel >= SearchLevels Then Exit Try
 
-                If Not StopRequested Then
-                    WriteReportStatusChanged(CurrentReportType, path, "", False, False)
-                    Await TraversalFileAsync(sourceName, path, sACTrustee, scanOptions)
+                If Not fsTfN Then
+                    ShowDetailedProgressTrack(ep, path, "", False, False)
+                    Await Traversal(sourceName, path, sACTrustee, scanOptions)
                 End If
 
                 Dim Files() As String = Directory.GetFiles(path)
@@ -38,13 +38,13 @@ Partial Public Class BuiltinReports
                     For Each FileName In Files
                         ' Once stop is requested, the remaining files are skipped through Continue
                         ' For rather than by leaving the loop.
-                        If If(txtStopRequest.Text.Trim, String.Empty) <> String.Empty Then StopRequested = True
+                        If If(Tboj4Z.Text.Trim, String.Empty) <> String.Empty Then fsTfN = True
                         If FileName <> String.Empty Then
 
-                            If StopRequested Then Continue For
+                            If fsTfN Then Continue For
 
-                            WriteReportStatusChanged(CurrentReportType, FileName, "", False, False)
-                            Await TraversalFileAsync(sourceName, FileName, sACTrustee, scanOptions)
+                            ShowDetailedProgressTrack(ep, FileName, "", False, False)
+                            Await Traversal(sourceName, FileName, sACTrustee, scanOptions)
 
                         End If
                     Next
@@ -65,8 +65,8 @@ Partial Public Class BuiltinReports
             Dim dirs() As String = Directory.GetDirectories(path)
             If dirs Is Nothing Then Exit Function
 
-            For Each dir In dirs
-                If txtStopRequest IsNot Nothing AndAlso If(txtStopRequest.Text, String.Empty) <> String.Empty Then StopRequested = True
+            For Each dir As String In dirs
+                If Tboj4Z IsNot Nothing AndAlso If(Tboj4Z.Text, String.Empty) <> String.Empty Then fsTfN = True
                 If dir <> String.Empty Then
                     ' A subfolder is skipped with its whole subtree when its name from
                     ' GetPathNameFromUNCPath starts with any SearchStartStringlist entry or ends
@@ -87,7 +87,7 @@ Partial Public Class BuiltinReports
                             Next
                         End If
                     End If
-                    ' The depth rises by one for each level, which FileStartLevel is compared
+                    ' The depth rises by one for each level, which Subfolderlevel is compared
                     ' against.
                     Await TraverseDirectoryWithFileAfterLevels(SearchLevels + 1, dir, sourceName, sACTrustee, scanOptions, MaxLevels)
                 End If
@@ -106,7 +106,7 @@ NextDirectory:
                 Dim RES As String = String.Empty
                 Dim SID As String = String.Empty
                 Dim ProcName = String.Empty
-                GetErrorDetailsForSaving(False, CurrentReportType, path, RES, SID, ProcName)
+                GetErrorDetailsForSaving(False, ep, path, RES, SID, ProcName)
 
                 ' Only when BackEndDatabase is 0, the long-path message is cut to its first
                 ' sentence, and RES and ProcName of 240 characters or more are cut to 200. For
@@ -128,8 +128,8 @@ NextDirectory:
 
                 ' The error text is appended as " <message> " to each value, so the main table and
                 ' the error records both show the cause in every column.
-                AddMainRecord(MainTable, sourceName, RES & " <" & errDescofVista & "> ", ProcName & " <" & errDescofVista & "> ", "", SID & " <" & errDescofVista & "> ", "", True)
-                AddErrorRecord(ErrorRecords, sourceName, RES & " <" & errDescofVista & "> ", ProcName & " <" & errDescofVista & "> ", SID & " <" & errDescofVista & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                StoreFileProperties(MainTable, sourceName, RES & " <" & errDescofVista & "> ", ProcName & " <" & errDescofVista & "> ", "", SID & " <" & errDescofVista & "> ", "", True)
+                StoreBasicFileSecurity(MtFKiZ, sourceName, RES & " <" & errDescofVista & "> ", ProcName & " <" & errDescofVista & "> ", SID & " <" & errDescofVista & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
 
@@ -145,9 +145,9 @@ NextDirectory:
     ''' </summary>
     Private Async Function TraverseDirectoryWithFileLeafLevels(SearchLevels As Long, path As String, sourceName As String, sACTrustee As String, scanOptions As String, MaxLevels As Long) As Task
 
-        If Not String.IsNullOrEmpty(txtStopRequest.Text.Trim) Then StopRequested = True : Exit Function
+        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) Then fsTfN = True : Exit Function
 
-        If ShowFiles = True And CurrentReportID = "Report210" Or CurrentReportID <> "Report210" Then
+        If fn = True And nqShBZ = "Report210" Or nqShBZ <> "Report210" Then
 
             Try
 
@@ -157,9 +157,9 @@ NextDirectory:
                 ' catch after the walk.
                 If chkdir.Count <> 0 Then Exit Try
 
-                If Not StopRequested Then
-                    WriteReportStatusChanged(CurrentReportType, path, "", False, False)
-                    Await TraversalFileAsync(sourceName, path, sACTrustee, scanOptions)
+                If Not fsTfN Then
+                    ShowDetailedProgressTrack(ep, path, "", False, False)
+                    Await Traversal(sourceName, path, sACTrustee, scanOptions)
                 End If
 
                 Dim Files() As String = Directory.GetFiles(path)
@@ -168,14 +168,14 @@ NextDirectory:
 
                     For Each FileName In Files
 
-                        If If(txtStopRequest.Text.Trim, String.Empty) <> String.Empty Then StopRequested = True
+                        If If(Tboj4Z.Text.Trim, String.Empty) <> String.Empty Then fsTfN = True
                         If chkdir.Count = 0 Then
                             If FileName <> String.Empty Then
 
-                                If StopRequested Then Continue For
+                                If fsTfN Then Continue For
 
-                                WriteReportStatusChanged(CurrentReportType, FileName, "", False, False)
-                                Await TraversalFileAsync(sourceName, FileName, sACTrustee, scanOptions)
+                                ShowDetailedProgressTrack(ep, FileName, "", False, False)
+                                Await Traversal(sourceName, FileName, sACTrustee, scanOptions)
 
                             End If
                         End If
@@ -195,8 +195,8 @@ NextDirectory:
             Dim dirs() As String = Directory.GetDirectories(path)
             If dirs Is Nothing Then Exit Function
 
-            For Each dir In dirs
-                If txtStopRequest IsNot Nothing AndAlso Not String.IsNullOrEmpty(txtStopRequest.Text) Then StopRequested = True
+            For Each dir As String In dirs
+                If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text) Then fsTfN = True
                 If Not String.IsNullOrEmpty(dir) Then
                     ' A subfolder is skipped with its whole subtree when its name starts with a
                     ' SearchStartStringlist entry or ends with a SearchEndStringlist entry. Case
@@ -232,7 +232,7 @@ NextDirectory:
                 Dim RES As String = String.Empty
                 Dim SID As String = String.Empty
                 Dim ProcName = String.Empty
-                GetErrorDetailsForSaving(False, CurrentReportType, path, RES, SID, ProcName)
+                GetErrorDetailsForSaving(False, ep, path, RES, SID, ProcName)
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     If errDescofVista = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
@@ -249,8 +249,8 @@ NextDirectory:
                     End If
                 End If
 
-                AddMainRecord(MainTable, sourceName, RES & " <" & errDescofVista & "> ", ProcName & " <" & errDescofVista & "> ", "", SID & " <" & errDescofVista & "> ", "", True)
-                AddErrorRecord(ErrorRecords, sourceName, RES & " <" & errDescofVista & "> ", ProcName & " <" & errDescofVista & "> ", SID & " <" & errDescofVista & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                StoreFileProperties(MainTable, sourceName, RES & " <" & errDescofVista & "> ", ProcName & " <" & errDescofVista & "> ", "", SID & " <" & errDescofVista & "> ", "", True)
+                StoreBasicFileSecurity(MtFKiZ, sourceName, RES & " <" & errDescofVista & "> ", ProcName & " <" & errDescofVista & "> ", SID & " <" & errDescofVista & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
 
@@ -265,12 +265,12 @@ NextDirectory:
     ''' </summary>
     Private Async Function TraverseDirectoryForOwnerUptoLevels(SearchLevels As Long, path As String, sourceName As String, sACTrustee As String, scanOptions As String, MaxLevels As Long) As Task
 
-        If Not String.IsNullOrEmpty(txtStopRequest.Text.Trim) Then StopRequested = True : Exit Function
+        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) Then fsTfN = True : Exit Function
 
         If SearchLevels >= MaxLevels Then Exit Function
 
-        ' Files are scanned only when ShowFiles is set, whatever the report.
-        If ShowFiles Then
+        ' Files are scanned only when fn is set, whatever the report.
+        If fn Then
 
             Try
 
@@ -278,11 +278,11 @@ NextDirectory:
                 Dim FileName As String = String.Empty
                 If Files IsNot Nothing Then
                     For Each FileName In Files
-                        If If(txtStopRequest.Text.Trim, String.Empty) <> String.Empty Then StopRequested = True
+                        If If(Tboj4Z.Text.Trim, String.Empty) <> String.Empty Then fsTfN = True
                         If FileName <> String.Empty Then
-                            If StopRequested Then Continue For
-                            WriteReportStatusChanged(CurrentReportType, FileName, "", False, False)
-                            Await TraversalFileAsync(sourceName, FileName, sACTrustee, scanOptions)
+                            If fsTfN Then Continue For
+                            ShowDetailedProgressTrack(ep, FileName, "", False, False)
+                            Await Traversal(sourceName, FileName, sACTrustee, scanOptions)
                         End If
                     Next
                 End If
@@ -298,8 +298,8 @@ NextDirectory:
             Dim dirs() As String = Directory.GetDirectories(path)
             If dirs Is Nothing Then Exit Function
 
-            For Each dir In dirs
-                If txtStopRequest IsNot Nothing AndAlso Not String.IsNullOrEmpty(txtStopRequest.Text) Then StopRequested = True
+            For Each dir As String In dirs
+                If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text) Then fsTfN = True
                 If Not String.IsNullOrEmpty(dir) Then
                     If SearchStartStringlist.Count <> 0 Or SearchEndStringlist.Count <> 0 Then
                         If SearchStartStringlist.Count <> 0 Then
@@ -317,11 +317,11 @@ NextDirectory:
                     End If
                     ' After a stop request, the remaining subfolders are neither scanned nor
                     ' walked.
-                    If StopRequested Then Continue For
-                    WriteReportStatusChanged(CurrentReportType, dir, "", False, False)
+                    If fsTfN Then Continue For
+                    ShowDetailedProgressTrack(ep, dir, "", False, False)
                     ' The subfolder is scanned before recursing, so its entry comes before the
                     ' entries of its contents.
-                    Await TraversalFileAsync(sourceName, dir, sACTrustee, scanOptions)
+                    Await Traversal(sourceName, dir, sACTrustee, scanOptions)
                     Await TraverseDirectoryForOwnerUptoLevels(SearchLevels + 1, dir, sourceName, sACTrustee, scanOptions, MaxLevels)
                 End If
 NextDirectory:
@@ -339,7 +339,7 @@ NextDirectory:
                 Dim RES As String = String.Empty
                 Dim SID As String = String.Empty
                 Dim ProcName = String.Empty
-                GetErrorDetailsForSaving(False, CurrentReportType, path, RES, SID, ProcName)
+                GetErrorDetailsForSaving(False, ep, path, RES, SID, ProcName)
 
                 ' Only when BackEndDatabase is 0, the long-path message is shortened, and RES and
                 ' ProcName of 240 characters or more are cut to 200 characters.
@@ -358,8 +358,8 @@ NextDirectory:
                     End If
                 End If
 
-                AddMainRecord(MainTable, sourceName, RES & " <" & errDescofVista & "> ", ProcName & " <" & errDescofVista & "> ", "", SID & " <" & errDescofVista & "> ", "", True)
-                AddErrorRecord(ErrorRecords, sourceName, RES & " <" & errDescofVista & "> ", ProcName & " <" & errDescofVista & "> ", SID & " <" & errDescofVista & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                StoreFileProperties(MainTable, sourceName, RES & " <" & errDescofVista & "> ", ProcName & " <" & errDescofVista & "> ", "", SID & " <" & errDescofVista & "> ", "", True)
+                StoreBasicFileSecurity(MtFKiZ, sourceName, RES & " <" & errDescofVista & "> ", ProcName & " <" & errDescofVista & "> ", SID & " <" & errDescofVista & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
 
