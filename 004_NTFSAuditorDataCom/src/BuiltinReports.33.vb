@@ -9,7 +9,7 @@ Partial Public Class BuiltinReports
 
 #Region "Variables"
 
-    Private gh As Dictionary(Of String, MemberShipInformation)
+    Private gh As New Dictionary(Of String, MemberShipInformation)
 
 #End Region
 

@@ -28,7 +28,7 @@ Partial Public Class BuiltinReports
     ''' <summary>
     ''' Entries waiting to be expanded by the two GetListedMemberInformation methods.
     ''' </summary>
-    Private gg As List(Of GroupMemeberInfo)
+    Private gg As New List(Of GroupMemeberInfo)
 
     Private gk As BufferBlock(Of FolderPipeline.FolderWorkItem)
     Private gl As ActionBlock(Of FolderPipeline.FolderWorkItem)
