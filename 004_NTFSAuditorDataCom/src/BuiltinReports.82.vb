@@ -16,8 +16,8 @@ Partial Public Class BuiltinReports
             DatabaseName = "NTFSSABR.ark"
 
             ' Create Share Folders for the given List of Servers
-            gf = New Dictionary(Of String, DomainDCInfo)
-            gg = New List(Of GroupMemeberInfo)
+            cDomainDCInfo = New Dictionary(Of String, DomainDCInfo)
+            cGroupMemberS = New List(Of GroupMemeberInfo)
 
             For iLoop = 0 To ComputerList.GetUpperBound(0) - 1
                 If Me.CancelLoop = True Then
@@ -25,7 +25,7 @@ Partial Public Class BuiltinReports
                 End If
 
                 sServerName = GetServerNameFromUNCPath(CStr(ComputerList(iLoop)))
-                gg.Clear()
+                cGroupMemberS.Clear()
 
                 If String.Compare(sServerName, AssignedServerName) <> 0 Then
                     AssignedDomainController = String.Empty
@@ -98,7 +98,7 @@ Partial Public Class BuiltinReports
 
             Directories = System.IO.Directory.GetDirectories(sRootFolderPath)
 
-            If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) Then
+            If txtStopRequest IsNot Nothing AndAlso Not String.IsNullOrEmpty(txtStopRequest.Text.Trim) Then
                 CancelLoop = True
                 Exit Try
 
@@ -134,7 +134,7 @@ Partial Public Class BuiltinReports
                 ' -------------------------------------
                 ' Process the Sub folders...
                 If CancelLoop Then Exit For
-                ShowDetailedProgressTrack(ep, DirName, "", False, False)
+                DisplayStatusMessage(CurrentRootPath, DirName, "", False, False)
 
                 Await TraversalEffectivePermForFolders(ServerName, DirName, DomainName, bFullControlPermission)
 
@@ -162,7 +162,7 @@ Exit_Try:
             Dim MessageLevel As String = String.Empty
             Dim ExceptionReason As String = String.Empty
             Dim Consequences As String = String.Empty
-            GetErrorDetailsForSaving(False, ep, sRootFolderPath, MessageLevel, ExceptionReason, Consequences)
+            GetErrorDetailsForSaving(False, CurrentRootPath, sRootFolderPath, MessageLevel, ExceptionReason, Consequences)
             If ADConnectionManager.BackEndDatabase = enumDataBaseOption.AuditorSqlServer Then
 
                 If ErrorDesc = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
@@ -201,13 +201,13 @@ Exit_Try:
 
         Try
             If fromlevel > uptolevel Then Exit Try
-            If String.Equals(ep, sFolderPath, StringComparison.InvariantCultureIgnoreCase) = False Then
+            If String.Equals(CurrentRootPath, sFolderPath, StringComparison.InvariantCultureIgnoreCase) = False Then
                 Await TraversalEffectivePermForFolders(ServerName, sFolderPath, DomainName, bFullControlPermission)
             End If
 
             Directories = System.IO.Directory.GetDirectories(sFolderPath)
 
-            If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) Then
+            If txtStopRequest IsNot Nothing AndAlso Not String.IsNullOrEmpty(txtStopRequest.Text.Trim) Then
                 CancelLoop = True
                 Exit Try
 
@@ -250,7 +250,7 @@ Exit_Try:
 
                 ' -------------------------------------
                 If CancelLoop Then Exit For
-                ShowDetailedProgressTrack(ep, sDirName, "", False, False)
+                DisplayStatusMessage(CurrentRootPath, sDirName, "", False, False)
 
                 ' -------------------------------------
 
@@ -272,7 +272,7 @@ Exit_Try:
             Dim ExceptionReason As String = String.Empty
             Dim Consequences As String = String.Empty
             ErrorDesc = ex.Message
-            GetErrorDetailsForSaving(False, ep, sFolderPath, MessageLevel, ExceptionReason, Consequences)
+            GetErrorDetailsForSaving(False, CurrentRootPath, sFolderPath, MessageLevel, ExceptionReason, Consequences)
             If ADConnectionManager.BackEndDatabase = enumDataBaseOption.AuditorSqlServer Then
                 If ErrorDesc = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
                     ErrorDesc = "The specified path, file name, or both are too long."
@@ -307,13 +307,13 @@ Exit_Try:
         Dim Directories() As String = Nothing
         Try
             If fromlevel = Onlylevel Then
-                If (String.Equals(ep, sFolderPath, StringComparison.InvariantCultureIgnoreCase)) = False Then
+                If (String.Equals(CurrentRootPath, sFolderPath, StringComparison.InvariantCultureIgnoreCase)) = False Then
                     Await TraversalEffectivePermForFolders(ServerName, sFolderPath, DomainName, bFullControlPermission)
                 End If
             End If
             Directories = System.IO.Directory.GetDirectories(sFolderPath)
 
-            If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) Then
+            If txtStopRequest IsNot Nothing AndAlso Not String.IsNullOrEmpty(txtStopRequest.Text.Trim) Then
                 CancelLoop = True
                 Exit Try
 
@@ -354,7 +354,7 @@ Exit_Try:
                 End If
 
                 If CancelLoop Then Exit For
-                ShowDetailedProgressTrack(ep, dirName, "", False, False)
+                DisplayStatusMessage(CurrentRootPath, dirName, "", False, False)
 
                 If LoadDacl = True Then
 
@@ -377,7 +377,7 @@ Exit_Try:
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "ProcessEffectiveDirectoryUptoLevel")
             WriteToLog(Err.Number, "Folder Path: " & sFolderPath, "Built-in Reports", "ProcessEffectiveDirectoryUptoLevel")
 
-            GetErrorDetailsForSaving(False, ep, sFolderPath, MessageLevel, ExceptionReason, Consequences)
+            GetErrorDetailsForSaving(False, CurrentRootPath, sFolderPath, MessageLevel, ExceptionReason, Consequences)
             If ADConnectionManager.BackEndDatabase = enumDataBaseOption.AuditorSqlServer Then
                 If ErrorDesc = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
                     ErrorDesc = "The specified path, file name, or both are too long."

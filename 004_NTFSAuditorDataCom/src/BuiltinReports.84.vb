@@ -7,14 +7,14 @@ Partial Public Class BuiltinReports
     ''' <summary>
     ''' Reports every file of sPath, then each subfolder. It descends into subfolders only when
     ''' recurse is True, so with recurse False only the direct files and subfolders of sPath get
-    ''' rows. A non-empty Tboj4Z cancels the walk. Once fsTfN is set, the loops
+    ''' rows. A non-empty CancelRequestTextBox cancels the walk. Once IsCancelled is set, the loops
     ''' keep running but skip every item.
     ''' </summary>
     Private Async Function ProcessDirectoryForEffectiveFile(ByVal sPath As String, GroupUserUniqueKey As String, UserName As String, recurse As Boolean, StepNumber As Boolean) As Task
         ' This check comes before any listing, so a cancelled walk returns without touching the
         ' disk.
-        If (Not String.IsNullOrEmpty(Tboj4Z.Text.Trim())) Then
-            fsTfN = True
+        If (Not String.IsNullOrEmpty(CancelRequestTextBox.Text.Trim())) Then
+            IsCancelled = True
         Else
             ' Files and subfolders are listed in separate Try blocks, so a folder whose file list
             ' fails still has its subfolders walked. An exception from one file ends the loop for
@@ -25,13 +25,13 @@ Partial Public Class BuiltinReports
                     For Each FilePath As String In Files
                         ' The check runs again for each file, so a cancel typed partway through a
                         ' folder takes effect at the next item.
-                        If (Not String.IsNullOrEmpty(Tboj4Z.Text.Trim())) Then
-                            fsTfN = True
+                        If (Not String.IsNullOrEmpty(CancelRequestTextBox.Text.Trim())) Then
+                            IsCancelled = True
                         End If
-                        If String.IsNullOrEmpty(FilePath) OrElse fsTfN Then
+                        If String.IsNullOrEmpty(FilePath) OrElse IsCancelled Then
                             Continue For
                         End If
-                        ShowDetailedProgressTrack(ep, FilePath, "", False, False)
+                        UpdateProgressStatus(StatusLabel, FilePath, "", False, False)
                         Await TraversalEffectiveFileAsync(GroupUserUniqueKey, FilePath, UserName, StepNumber)
                     Next
                 End If
@@ -43,21 +43,21 @@ Partial Public Class BuiltinReports
                     Dim SID As String = String.Empty
                     Dim NTAccount As String = String.Empty
                     Dim Type As String = String.Empty
-                    GetErrorDetailsForSaving(False, ep, sPath, SID, NTAccount, Type)
+                    GetErrorDetailsForSaving(False, StatusLabel, sPath, SID, NTAccount, Type)
                     ' The error text goes in angle brackets after the SID, type and path columns,
                     ' so the row shows why this path has no permission data. Errors from the file
                     ' listing are tagged TYPE_FILE, and errors from the subfolder listing
                     ' TYPE_FOLDER.
-                    StoreFileProperties(MainTable, GroupUserUniqueKey, SID & " <" & ErrorMessage & "> ", Type & " <" & ErrorMessage & "> ", TYPE_FILE, sPath & " <" & ErrorMessage & "> ", "", True)
-                    StoreFolderSecurity(MtFKiZ, GroupUserUniqueKey, SID & " <" & ErrorMessage & "> ", Type & " <" & ErrorMessage & "> ", sPath & " <" & ErrorMessage & "> ", "", "", "", "", "", "", "", "", True, "")
+                    AddReportRow(MainTable, GroupUserUniqueKey, SID & " <" & ErrorMessage & "> ", Type & " <" & ErrorMessage & "> ", PathType.TYPE_FILE, sPath & " <" & ErrorMessage & "> ", "", True)
+                    AddStatusSummaryRow(StatusSummaryTable, GroupUserUniqueKey, SID & " <" & ErrorMessage & "> ", Type & " <" & ErrorMessage & "> ", sPath & " <" & ErrorMessage & "> ", "", "", "", "", "", "", "", "", True, "")
                 End If
             End Try
             Try
                 Dim subdirectoryEntries() As String = System.IO.Directory.GetDirectories(sPath)
                 If Not subdirectoryEntries Is Nothing Then
                     For Each Subdirectory As String In subdirectoryEntries
-                        If (Not Me.Tboj4Z Is Nothing) AndAlso (Not Me.Tboj4Z.Text = "") Then
-                            fsTfN = True
+                        If (Not Me.CancelRequestTextBox Is Nothing) AndAlso (Not Me.CancelRequestTextBox.Text = "") Then
+                            IsCancelled = True
                         End If
                         If Not Subdirectory = "" Then
                             ' A subfolder is skipped, with everything under it, when its name
@@ -90,10 +90,10 @@ Partial Public Class BuiltinReports
                             ' Cancellation is checked here as well as at the top of the call, so a
                             ' cancelled walk neither reports nor descends into the remaining
                             ' subfolders.
-                            If fsTfN Then
+                            If IsCancelled Then
                                 Continue For
                             End If
-                            ShowDetailedProgressTrack(ep, Subdirectory, "", False, False)
+                            UpdateProgressStatus(StatusLabel, Subdirectory, "", False, False)
                             ' The subfolder's own row is written before the rows of its contents.
                             Await TraversalEffectiveFileAsync(GroupUserUniqueKey, Subdirectory, UserName, StepNumber)
                             If (recurse) Then
@@ -111,9 +111,9 @@ NextSubdirectory:
                     Dim SID As String = String.Empty
                     Dim NTAccount As String = String.Empty
                     Dim Type As String = String.Empty
-                    GetErrorDetailsForSaving(False, ep, sPath, SID, NTAccount, Type)
-                    StoreFileProperties(MainTable, GroupUserUniqueKey, SID & " <" & ErrorMessage & "> ", Type & " <" & ErrorMessage & "> ", TYPE_FOLDER, sPath & " <" & ErrorMessage & "> ", "", True)
-                    StoreFolderSecurity(MtFKiZ, GroupUserUniqueKey, SID & " <" & ErrorMessage & "> ", Type & " <" & ErrorMessage & "> ", sPath & " <" & ErrorMessage & "> ", "", "", "", "", "", "", "", "", True, "")
+                    GetErrorDetailsForSaving(False, StatusLabel, sPath, SID, NTAccount, Type)
+                    AddReportRow(MainTable, GroupUserUniqueKey, SID & " <" & ErrorMessage & "> ", Type & " <" & ErrorMessage & "> ", PathType.TYPE_FOLDER, sPath & " <" & ErrorMessage & "> ", "", True)
+                    AddStatusSummaryRow(StatusSummaryTable, GroupUserUniqueKey, SID & " <" & ErrorMessage & "> ", Type & " <" & ErrorMessage & "> ", sPath & " <" & ErrorMessage & "> ", "", "", "", "", "", "", "", "", True, "")
                 End If
             End Try
         End If
@@ -126,20 +126,20 @@ NextSubdirectory:
     ''' each grandchild folder gets a row of its own but none of its contents.
     ''' </summary>
     Private Async Function ProcessDirectoryForEffectiveFileUptoLevel(ByVal depth As Long, ByVal howFar As Long, sPath As String, GroupUserUniqueKey As String, UserName As String, StepNumber As Boolean) As Task
-        If (Not String.IsNullOrEmpty(Tboj4Z.Text.Trim())) Then
-            fsTfN = True
+        If (Not String.IsNullOrEmpty(CancelRequestTextBox.Text.Trim())) Then
+            IsCancelled = True
         ElseIf depth <= howFar Then
             Try
                 Dim Files() As String = System.IO.Directory.GetFiles(sPath)
                 If Not Files Is Nothing Then
                     For Each FilePath As String In Files
-                        If (Not String.IsNullOrEmpty(Tboj4Z.Text.Trim())) Then
-                            fsTfN = True
+                        If (Not String.IsNullOrEmpty(CancelRequestTextBox.Text.Trim())) Then
+                            IsCancelled = True
                         End If
-                        If String.IsNullOrEmpty(FilePath) OrElse fsTfN Then
+                        If String.IsNullOrEmpty(FilePath) OrElse IsCancelled Then
                             Continue For
                         End If
-                        ShowDetailedProgressTrack(ep, FilePath, "", False, False)
+                        UpdateProgressStatus(StatusLabel, FilePath, "", False, False)
                         Await TraversalEffectiveFileAsync(GroupUserUniqueKey, FilePath, UserName, StepNumber)
                     Next
                 End If
@@ -151,17 +151,17 @@ NextSubdirectory:
                     Dim SID As String = String.Empty
                     Dim NTAccount As String = String.Empty
                     Dim Type As String = String.Empty
-                    GetErrorDetailsForSaving(False, ep, sPath, SID, NTAccount, Type)
-                    StoreFileProperties(MainTable, GroupUserUniqueKey, SID & " <" & ErrorMessage & "> ", Type & " <" & ErrorMessage & "> ", TYPE_FILE, sPath & " <" & ErrorMessage & "> ", "", True)
-                    StoreFolderSecurity(MtFKiZ, GroupUserUniqueKey, SID & " <" & ErrorMessage & "> ", Type & " <" & ErrorMessage & "> ", sPath & " <" & ErrorMessage & "> ", "", "", "", "", "", "", "", "", True, "")
+                    GetErrorDetailsForSaving(False, StatusLabel, sPath, SID, NTAccount, Type)
+                    AddReportRow(MainTable, GroupUserUniqueKey, SID & " <" & ErrorMessage & "> ", Type & " <" & ErrorMessage & "> ", PathType.TYPE_FILE, sPath & " <" & ErrorMessage & "> ", "", True)
+                    AddStatusSummaryRow(StatusSummaryTable, GroupUserUniqueKey, SID & " <" & ErrorMessage & "> ", Type & " <" & ErrorMessage & "> ", sPath & " <" & ErrorMessage & "> ", "", "", "", "", "", "", "", "", True, "")
                 End If
             End Try
             Try
                 Dim subdirectoryEntries() As String = System.IO.Directory.GetDirectories(sPath)
                 If Not subdirectoryEntries Is Nothing Then
                     For Each Subdirectory As String In subdirectoryEntries
-                        If (Not Me.Tboj4Z Is Nothing) AndAlso (Not Me.Tboj4Z.Text = "") Then
-                            fsTfN = True
+                        If (Not Me.CancelRequestTextBox Is Nothing) AndAlso (Not Me.CancelRequestTextBox.Text = "") Then
+                            IsCancelled = True
                         End If
                         If Not Subdirectory = "" Then
                             If SearchStartStringlist.Count <> 0 Or SearchEndStringlist.Count <> 0 Then
@@ -186,10 +186,10 @@ NextSubdirectory:
                             End If
                             ' Cancellation is checked here, after the name filter, so a cancelled
                             ' walk neither reports nor recurses.
-                            If fsTfN Then
+                            If IsCancelled Then
                                 Continue For
                             End If
-                            ShowDetailedProgressTrack(ep, Subdirectory, "", False, False)
+                            UpdateProgressStatus(StatusLabel, Subdirectory, "", False, False)
                             Await TraversalEffectiveFileAsync(GroupUserUniqueKey, Subdirectory, UserName, StepNumber)
                             ' Recurses with no depth test of its own; the test at the top of the
                             ' called method stops the walk.
@@ -206,41 +206,41 @@ NextSubdirectory:
                     Dim SID As String = String.Empty
                     Dim NTAccount As String = String.Empty
                     Dim Type As String = String.Empty
-                    GetErrorDetailsForSaving(False, ep, sPath, SID, NTAccount, Type)
-                    StoreFileProperties(MainTable, GroupUserUniqueKey, SID & " <" & ErrorMessage & "> ", Type & " <" & ErrorMessage & "> ", TYPE_FOLDER, sPath & " <" & ErrorMessage & "> ", "", True)
-                    StoreFolderSecurity(MtFKiZ, GroupUserUniqueKey, SID & " <" & ErrorMessage & "> ", Type & " <" & ErrorMessage & "> ", sPath & " <" & ErrorMessage & "> ", "", "", "", "", "", "", "", "", True, "")
+                    GetErrorDetailsForSaving(False, StatusLabel, sPath, SID, NTAccount, Type)
+                    AddReportRow(MainTable, GroupUserUniqueKey, SID & " <" & ErrorMessage & "> ", Type & " <" & ErrorMessage & "> ", PathType.TYPE_FOLDER, sPath & " <" & ErrorMessage & "> ", "", True)
+                    AddStatusSummaryRow(StatusSummaryTable, GroupUserUniqueKey, SID & " <" & ErrorMessage & "> ", Type & " <" & ErrorMessage & "> ", sPath & " <" & ErrorMessage & "> ", "", "", "", "", "", "", "", "", True, "")
                 End If
             End Try
         End If
     End Function
 
     ''' <summary>
-    ''' Reports a folder and its files only when depth equals Subfolderlevel. Folders above that
+    ''' Reports a folder and its files only when depth equals SelectedLevel. Folders above that
     ''' level produce no rows but are still walked to reach it. Unlike the other two methods, the
     ''' folder is reported by its own call rather than by its parent.
     ''' </summary>
     Private Async Function ProcessDirectoryForEffectiveFileOnlyLevel(ByVal depth As Long, ByVal howFar As Long, sPath As String, GroupUserUniqueKey As String, UserName As String, StepNumber As Boolean) As Task
-        If (Not String.IsNullOrEmpty(Tboj4Z.Text.Trim())) Then
-            fsTfN = True
+        If (Not String.IsNullOrEmpty(CancelRequestTextBox.Text.Trim())) Then
+            IsCancelled = True
         Else
             Try
                 ' The folder's row is written before the rows of its files.
-                If Subfolderlevel = depth Then
-                    If Not fsTfN Then
-                        ShowDetailedProgressTrack(ep, sPath, "", False, False)
+                If SelectedLevel = depth Then
+                    If Not IsCancelled Then
+                        UpdateProgressStatus(StatusLabel, sPath, "", False, False)
                         Await TraversalEffectiveFileAsync(GroupUserUniqueKey, sPath, UserName, StepNumber)
                     End If
                     Dim Files() As String = System.IO.Directory.GetFiles(sPath)
                     If Not Files Is Nothing Then
                         For Each FilePath As String In Files
-                            If (Not String.IsNullOrEmpty(Tboj4Z.Text.Trim())) Then
-                                fsTfN = True
+                            If (Not String.IsNullOrEmpty(CancelRequestTextBox.Text.Trim())) Then
+                                IsCancelled = True
                             End If
-                            If Subfolderlevel = depth Then
-                                If String.IsNullOrEmpty(FilePath) OrElse fsTfN Then
+                            If SelectedLevel = depth Then
+                                If String.IsNullOrEmpty(FilePath) OrElse IsCancelled Then
                                     Continue For
                                 End If
-                                ShowDetailedProgressTrack(ep, FilePath, "", False, False)
+                                UpdateProgressStatus(StatusLabel, FilePath, "", False, False)
                                 Await TraversalEffectiveFileAsync(GroupUserUniqueKey, FilePath, UserName, StepNumber)
                             End If
                         Next
@@ -254,19 +254,19 @@ NextSubdirectory:
                     Dim SID As String = String.Empty
                     Dim NTAccount As String = String.Empty
                     Dim Type As String = String.Empty
-                    GetErrorDetailsForSaving(False, ep, sPath, SID, NTAccount, Type)
-                    StoreFileProperties(MainTable, GroupUserUniqueKey, SID & " <" & ErrorMessage & "> ", Type & " <" & ErrorMessage & "> ", TYPE_FILE, sPath & " <" & ErrorMessage & "> ", "", True)
-                    StoreFolderSecurity(MtFKiZ, GroupUserUniqueKey, SID & " <" & ErrorMessage & "> ", Type & " <" & ErrorMessage & "> ", sPath & " <" & ErrorMessage & "> ", "", "", "", "", "", "", "", "", True, "")
+                    GetErrorDetailsForSaving(False, StatusLabel, sPath, SID, NTAccount, Type)
+                    AddReportRow(MainTable, GroupUserUniqueKey, SID & " <" & ErrorMessage & "> ", Type & " <" & ErrorMessage & "> ", PathType.TYPE_FILE, sPath & " <" & ErrorMessage & "> ", "", True)
+                    AddStatusSummaryRow(StatusSummaryTable, GroupUserUniqueKey, SID & " <" & ErrorMessage & "> ", Type & " <" & ErrorMessage & "> ", sPath & " <" & ErrorMessage & "> ", "", "", "", "", "", "", "", "", True, "")
                 End If
             End Try
             ' Subfolders are listed at every depth, whether or not this folder matched
-            ' Subfolderlevel, because the matching folders can only be reached through them.
+            ' SelectedLevel, because the matching folders can only be reached through them.
             Try
                 Dim subdirectoryEntries() As String = System.IO.Directory.GetDirectories(sPath)
                 If Not subdirectoryEntries Is Nothing Then
                     For Each Subdirectory As String In subdirectoryEntries
-                        If (Not Me.Tboj4Z Is Nothing) AndAlso (Not Me.Tboj4Z.Text = "") Then
-                            fsTfN = True
+                        If (Not Me.CancelRequestTextBox Is Nothing) AndAlso (Not Me.CancelRequestTextBox.Text = "") Then
+                            IsCancelled = True
                         End If
                         If Not Subdirectory = "" Then
                             If SearchStartStringlist.Count <> 0 Or SearchEndStringlist.Count <> 0 Then
@@ -304,9 +304,9 @@ NextSubdirectory:
                     Dim SID As String = String.Empty
                     Dim NTAccount As String = String.Empty
                     Dim Type As String = String.Empty
-                    GetErrorDetailsForSaving(False, ep, sPath, SID, NTAccount, Type)
-                    StoreFileProperties(MainTable, GroupUserUniqueKey, SID & " <" & ErrorMessage & "> ", Type & " <" & ErrorMessage & "> ", TYPE_FOLDER, sPath & " <" & ErrorMessage & "> ", "", True)
-                    StoreFolderSecurity(MtFKiZ, GroupUserUniqueKey, SID & " <" & ErrorMessage & "> ", Type & " <" & ErrorMessage & "> ", sPath & " <" & ErrorMessage & "> ", "", "", "", "", "", "", "", "", True, "")
+                    GetErrorDetailsForSaving(False, StatusLabel, sPath, SID, NTAccount, Type)
+                    AddReportRow(MainTable, GroupUserUniqueKey, SID & " <" & ErrorMessage & "> ", Type & " <" & ErrorMessage & "> ", PathType.TYPE_FOLDER, sPath & " <" & ErrorMessage & "> ", "", True)
+                    AddStatusSummaryRow(StatusSummaryTable, GroupUserUniqueKey, SID & " <" & ErrorMessage & "> ", Type & " <" & ErrorMessage & "> ", sPath & " <" & ErrorMessage & "> ", "", "", "", "", "", "", "", "", True, "")
                 End If
             End Try
         End If

@@ -14,10 +14,10 @@ Partial Public Class BuiltinReports
 
     Private Async Function ProcessDirectoryForEffectiveFileUptoLevel(ByVal TotalLevel As Long, ByVal CurrentLevel As Long, ByVal FolderPath As String, ByVal zipReportName As String, ByVal databaseReportName As String, ByVal csvReportName As String) As Task
 
-        ' Any non-blank text in Tboj4Z means cancel. Setting fsTfN also lets the
+        ' Any non-blank text in CancelTextBox means cancel. Setting StopTraversal also lets the
         ' loops in the callers see the cancel.
-        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-            fsTfN = True
+        If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+            StopTraversal = True
             Exit Function
         End If
 
@@ -29,8 +29,8 @@ Partial Public Class BuiltinReports
                 Exit Try
             End If
 
-            If Not fsTfN Then
-                ShowDetailedProgressTrack(ep, FolderPath, "", False, False)
+            If Not StopTraversal Then
+                ctrlTraverseInfo(RootFolderPath, FolderPath, "", False, False)
 
                 Await TraversalEffectiveFileAsync(zipReportName, FolderPath, databaseReportName, csvReportName)
             End If
@@ -43,15 +43,15 @@ Partial Public Class BuiltinReports
             For Each filePath As String In files
                 ' Cancel is checked for every file, so a large folder can stop part-way. The files
                 ' left over are passed by Continue For without being reported.
-                If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-                    fsTfN = True
+                If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+                    StopTraversal = True
                 End If
 
-                If String.IsNullOrEmpty(filePath) OrElse fsTfN Then
+                If String.IsNullOrEmpty(filePath) OrElse StopTraversal Then
                     Continue For
                 Else
 
-                    ShowDetailedProgressTrack(ep, filePath, "", False, False)
+                    ctrlTraverseInfo(RootFolderPath, filePath, "", False, False)
 
                     Await TraversalEffectiveFileAsync(zipReportName, filePath, databaseReportName, csvReportName)
 
@@ -69,11 +69,11 @@ Partial Public Class BuiltinReports
                 Dim xlsErrorMessage As String = String.Empty
                 Dim sheetName As String = String.Empty
                 Dim csvErrorMessage As String = String.Empty
-                GetErrorDetailsForSaving(False, ep, FolderPath, xlsErrorMessage, sheetName, csvErrorMessage)
+                GetErrorDetailsForSaving(False, RootFolderPath, FolderPath, xlsErrorMessage, sheetName, csvErrorMessage)
                 ' TYPE_FILE marks this as a failure in the folder-entry and file pass. The Catch
                 ' below uses TYPE_FOLDER for a failure in the subfolder walk.
-                StoreFileProperties(MainTable, zipReportName, xlsErrorMessage & " <" & tempError & "> ", csvErrorMessage & " <" & tempError & "> ", TYPE_FILE, FolderPath & " <" & tempError & "> ", "", True)
-                StoreFolderSecurity(ReportTable, zipReportName, xlsErrorMessage & " <" & tempError & "> ", csvErrorMessage & " <" & tempError & "> ", FolderPath & " <" & tempError & "> ", "", "", "", "", "", "", "", "", True, "")
+                AddToMainTableReportExcel(MainTable, zipReportName, xlsErrorMessage & " <" & tempError & "> ", csvErrorMessage & " <" & tempError & "> ", TYPE_FILE, FolderPath & " <" & tempError & "> ", "", True)
+                AddToReportTable(ReportTable, zipReportName, xlsErrorMessage & " <" & tempError & "> ", csvErrorMessage & " <" & tempError & "> ", FolderPath & " <" & tempError & "> ", "", "", "", "", "", "", "", "", True, "")
             End If
 
         End Try
@@ -89,9 +89,9 @@ Partial Public Class BuiltinReports
             For Each subFolderPath As String In subFolders
                 ' This check does not trim, so text made only of spaces also sets the flag. The
                 ' loop keeps going after the flag is set, and each routine it calls checks
-                ' Tboj4Z when it starts.
-                If (Not Tboj4Z Is Nothing) AndAlso Tboj4Z.Text <> "" Then
-                    fsTfN = True
+                ' CancelTextBox when it starts.
+                If (Not CancelTextBox Is Nothing) AndAlso CancelTextBox.Text <> "" Then
+                    StopTraversal = True
                 End If
                 If subFolderPath = "" Then
                     Continue For
@@ -136,9 +136,9 @@ NextFolder:
                 Dim xlsErrorMessage As String = String.Empty
                 Dim sheetName As String = String.Empty
                 Dim csvErrorMessage As String = String.Empty
-                GetErrorDetailsForSaving(False, ep, FolderPath, xlsErrorMessage, sheetName, csvErrorMessage)
-                StoreFileProperties(MainTable, zipReportName, xlsErrorMessage & " <" & tempError & "> ", csvErrorMessage & " <" & tempError & "> ", TYPE_FOLDER, FolderPath & " <" & tempError & "> ", "", True)
-                StoreFolderSecurity(ReportTable, zipReportName, xlsErrorMessage & " <" & tempError & "> ", csvErrorMessage & " <" & tempError & "> ", FolderPath & " <" & tempError & "> ", "", "", "", "", "", "", "", "", True, "")
+                GetErrorDetailsForSaving(False, RootFolderPath, FolderPath, xlsErrorMessage, sheetName, csvErrorMessage)
+                AddToMainTableReportExcel(MainTable, zipReportName, xlsErrorMessage & " <" & tempError & "> ", csvErrorMessage & " <" & tempError & "> ", TYPE_FOLDER, FolderPath & " <" & tempError & "> ", "", True)
+                AddToReportTable(ReportTable, zipReportName, xlsErrorMessage & " <" & tempError & "> ", csvErrorMessage & " <" & tempError & "> ", FolderPath & " <" & tempError & "> ", "", "", "", "", "", "", "", "", True, "")
             End If
 
         End Try
@@ -150,8 +150,8 @@ NextFolder:
     ''' </summary>
     Private Async Function ProcessDirectoryForEffectiveFileAfterLevel(ByVal TotalLevel As Long, ByVal CurrentLevel As Long, ByVal FolderPath As String, ByVal zipReportName As String, ByVal databaseReportName As String, ByVal csvReportName As String) As Task
 
-        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-            fsTfN = True
+        If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+            StopTraversal = True
             Exit Function
         End If
 
@@ -164,8 +164,8 @@ NextFolder:
                 Exit Try
             End If
 
-            If Not fsTfN Then
-                ShowDetailedProgressTrack(ep, FolderPath, "", False, False)
+            If Not StopTraversal Then
+                ctrlTraverseInfo(RootFolderPath, FolderPath, "", False, False)
 
                 Await TraversalEffectiveFileAsync(zipReportName, FolderPath, databaseReportName, csvReportName)
             End If
@@ -176,14 +176,14 @@ NextFolder:
                 Exit Try
             End If
             For Each filePath As String In files
-                If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-                    fsTfN = True
+                If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+                    StopTraversal = True
                 End If
-                If childFolders.Count <> 0 OrElse String.IsNullOrEmpty(filePath) OrElse fsTfN Then
+                If childFolders.Count <> 0 OrElse String.IsNullOrEmpty(filePath) OrElse StopTraversal Then
                     Continue For
                 Else
 
-                    ShowDetailedProgressTrack(ep, filePath, "", False, False)
+                    ctrlTraverseInfo(RootFolderPath, filePath, "", False, False)
 
                     Await TraversalEffectiveFileAsync(zipReportName, filePath, databaseReportName, csvReportName)
                 End If
@@ -197,9 +197,9 @@ NextFolder:
                 Dim xlsErrorMessage As String = String.Empty
                 Dim sheetName As String = String.Empty
                 Dim csvErrorMessage As String = String.Empty
-                GetErrorDetailsForSaving(False, ep, FolderPath, xlsErrorMessage, sheetName, csvErrorMessage)
-                StoreFileProperties(MainTable, zipReportName, xlsErrorMessage & " <" & tempError & "> ", csvErrorMessage & " <" & tempError & "> ", TYPE_FILE, FolderPath & " <" & tempError & "> ", "", True)
-                StoreFolderSecurity(ReportTable, zipReportName, xlsErrorMessage & " <" & tempError & "> ", csvErrorMessage & " <" & tempError & "> ", FolderPath & " <" & tempError & "> ", "", "", "", "", "", "", "", "", True, "")
+                GetErrorDetailsForSaving(False, RootFolderPath, FolderPath, xlsErrorMessage, sheetName, csvErrorMessage)
+                AddToMainTableReportExcel(MainTable, zipReportName, xlsErrorMessage & " <" & tempError & "> ", csvErrorMessage & " <" & tempError & "> ", TYPE_FILE, FolderPath & " <" & tempError & "> ", "", True)
+                AddToReportTable(ReportTable, zipReportName, xlsErrorMessage & " <" & tempError & "> ", csvErrorMessage & " <" & tempError & "> ", FolderPath & " <" & tempError & "> ", "", "", "", "", "", "", "", "", True, "")
             End If
 
         End Try
@@ -211,8 +211,8 @@ NextFolder:
                 Exit Function
             End If
             For Each subFolderPath As String In subFolders
-                If (Not Tboj4Z Is Nothing) AndAlso Tboj4Z.Text <> "" Then
-                    fsTfN = True
+                If (Not CancelTextBox Is Nothing) AndAlso CancelTextBox.Text <> "" Then
+                    StopTraversal = True
                 End If
                 If subFolderPath = "" Then
                     Continue For
@@ -250,9 +250,9 @@ NextFolder:
                 Dim xlsErrorMessage As String = String.Empty
                 Dim sheetName As String = String.Empty
                 Dim csvErrorMessage As String = String.Empty
-                GetErrorDetailsForSaving(False, ep, FolderPath, xlsErrorMessage, sheetName, csvErrorMessage)
-                StoreFileProperties(MainTable, zipReportName, xlsErrorMessage & " <" & tempError & "> ", csvErrorMessage & " <" & tempError & "> ", TYPE_FOLDER, FolderPath & " <" & tempError & "> ", "", True)
-                StoreFolderSecurity(ReportTable, zipReportName, xlsErrorMessage & " <" & tempError & "> ", csvErrorMessage & " <" & tempError & "> ", FolderPath & " <" & tempError & "> ", "", "", "", "", "", "", "", "", True, "")
+                GetErrorDetailsForSaving(False, RootFolderPath, FolderPath, xlsErrorMessage, sheetName, csvErrorMessage)
+                AddToMainTableReportExcel(MainTable, zipReportName, xlsErrorMessage & " <" & tempError & "> ", csvErrorMessage & " <" & tempError & "> ", TYPE_FOLDER, FolderPath & " <" & tempError & "> ", "", True)
+                AddToReportTable(ReportTable, zipReportName, xlsErrorMessage & " <" & tempError & "> ", csvErrorMessage & " <" & tempError & "> ", FolderPath & " <" & tempError & "> ", "", "", "", "", "", "", "", "", True, "")
             End If
 
         End Try
@@ -269,9 +269,9 @@ NextFolder:
         Try
             Dim subFolders() As String = Directory.GetDirectories(FolderPath)
             ' Cancel is checked once, before the loop. If it is set, no subfolder of this folder
-            ' is audited. Inside the loop only fsTfN is tested.
-            If (Not Tboj4Z Is Nothing) AndAlso (Not String.IsNullOrEmpty(Tboj4Z.Text.Trim())) Then
-                fsTfN = True
+            ' is audited. Inside the loop only StopTraversal is tested.
+            If (Not CancelTextBox Is Nothing) AndAlso (Not String.IsNullOrEmpty(CancelTextBox.Text.Trim())) Then
+                StopTraversal = True
             ElseIf subFolders IsNot Nothing Then
                 For Each subFolderPath As String In subFolders
                     If (SearchStartStringlist.Count <> 0) Or (SearchEndStringlist.Count <> 0) Then
@@ -293,13 +293,13 @@ NextFolder:
                         End If
                     End If
                     If Not String.IsNullOrEmpty(subFolderPath) Then
-                        If (fsTfN = True) Then
+                        If (StopTraversal = True) Then
                             ' Exit For, not Continue For, so all the remaining sibling folders are
                             ' dropped once traversal stops.
                             Exit For
                         End If
 
-                        ShowDetailedProgressTrack(ep, subFolderPath, "", False, False)
+                        ctrlTraverseInfo(RootFolderPath, subFolderPath, "", False, False)
                         Await AuditFolderAsync(zRptName, AssignedDomainName, subFolderPath, auditFileName)
                         If (auditif = True) Then
                             Await ProcessDirectoryForAudit(auditif, subFolderPath, zRptName, auditFileName)
@@ -330,12 +330,12 @@ NextFolder:
                 Exit Function
             End If
             ' The root folder is compared without regard to case and is never audited here.
-            If Not String.Equals(ep, FolderPath, StringComparison.InvariantCultureIgnoreCase) Then
+            If Not String.Equals(RootFolderPath, FolderPath, StringComparison.InvariantCultureIgnoreCase) Then
                 Await AuditFolderAsync(zRptName, FolderPath, CStr(databaseReportName), CBool(csvReportName))
             End If
             Dim subFolders() As String = Directory.GetDirectories(FolderPath)
-            If Not (Tboj4Z Is Nothing) AndAlso Not (String.IsNullOrEmpty(Tboj4Z.Text.Trim())) Then
-                fsTfN = True
+            If Not (CancelTextBox Is Nothing) AndAlso Not (String.IsNullOrEmpty(CancelTextBox.Text.Trim())) Then
+                StopTraversal = True
             ElseIf subFolders IsNot Nothing Then
                 For Each subFolderPath As String In subFolders
                     If Not String.IsNullOrEmpty(subFolderPath) Then
@@ -357,13 +357,13 @@ NextFolder:
                                 Next
                             End If
                         End If
-                        If (fsTfN = True) Then
+                        If (StopTraversal = True) Then
                             Exit For
                         End If
                         ' Every subfolder is shown in the progress display. With auditif False it
                         ' is only shown, because the audit happens at the start of the recursive
                         ' call.
-                        ShowDetailedProgressTrack(ep, subFolderPath, "", False, False)
+                        ctrlTraverseInfo(RootFolderPath, subFolderPath, "", False, False)
 
                         If (auditif = True) Then
                             Await ProcessDirectoryAuditUptoLevel(CurrentLevel + 1, TotalLevel, auditif, subFolderPath, zRptName, databaseReportName, csvReportName)

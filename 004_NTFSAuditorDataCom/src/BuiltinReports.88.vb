@@ -39,7 +39,7 @@ Partial Public Class BuiltinReports
                             If (String.IsNullOrEmpty(FileNew) OrElse fileContentMatched) Then
                                 Continue For
                             End If
-                            WriteErrorAndInformationLog(ep, FileNew, "", False, False)
+                            WriteErrorAndInformationLog(RootFolderPath, FileNew, "", False, False)
                             Await CheckDirectoryAndFileNameAttributes(_office365Id, isHaisedforPowerSearch, FileNew, _root)
                         Next
                     End If
@@ -52,14 +52,14 @@ Partial Public Class BuiltinReports
                         Dim sErrDescription As String = String.Empty
                         Dim sErrDescriptionTextfile As String = String.Empty
                         Dim sErrDescriptionWordDoc As String = String.Empty
-                        GetErrorDetailsForSaving(False, ep, _currentFolderPath, sErrDescription, sErrDescriptionTextfile, sErrDescriptionWordDoc)
+                        GetErrorDetailsForSaving(False, RootFolderPath, _currentFolderPath, sErrDescription, sErrDescriptionTextfile, sErrDescriptionWordDoc)
                         UpdateUIDataGridView(MainTable, _office365Id, sErrDescription & " " & "<" & errorMessageStr & ">" & " ", sErrDescriptionWordDoc & " " & "<" & errorMessageStr & ">" & " ", TYPE_FILE, _currentFolderPath & " " & "<" & errorMessageStr & ">" & " ", "", True)
                         UpdateTable(DetailsTable, _office365Id, sErrDescription & " " & "<" & errorMessageStr & ">" & " ", sErrDescriptionWordDoc & " " & "<" & errorMessageStr & ">" & " ", _currentFolderPath & " " & "<" & errorMessageStr & ">" & " ", "", "", "", "", "", "", "", "", True, "")
                     End If
                 End Try
                 ' The start folder itself is never checked as an entry, compared ignoring case.
                 ' Every other folder in range is checked after its files.
-                If Not String.Equals(ep, _currentFolderPath, StringComparison.InvariantCultureIgnoreCase) Then
+                If Not String.Equals(RootFolderPath, _currentFolderPath, StringComparison.InvariantCultureIgnoreCase) Then
                     Await CheckDirectoryAndFileNameAttributes(_office365Id, isHaisedforPowerSearch, _currentFolderPath, _root)
                 End If
                 Dim mysubfolders() As String = IO.Directory.GetDirectories(_currentFolderPath)
@@ -110,7 +110,7 @@ Partial Public Class BuiltinReports
                         Exit For
                     End If
 
-                    WriteErrorAndInformationLog(ep, traverseFolder, "", False, False)
+                    WriteErrorAndInformationLog(RootFolderPath, traverseFolder, "", False, False)
 
                     ' With _findFiles False, subfolders are logged but not entered, so nothing
                     ' below the start folder is reached.
@@ -135,7 +135,7 @@ nextFolder:
             Dim errDescriptionTextFile As String = String.Empty
             Dim errDescriptionWordDoc As String = String.Empty
 
-            GetErrorDetailsForSaving(False, ep, _currentFolderPath, errDescription, errDescriptionTextFile, errDescriptionWordDoc)
+            GetErrorDetailsForSaving(False, RootFolderPath, _currentFolderPath, errDescription, errDescriptionTextFile, errDescriptionWordDoc)
 
             ' Only for BackEndDatabase 0 are texts shortened before the report rows are built. A
             ' description of 240 or more characters keeps its first 200, and a path of 240 or more
@@ -185,7 +185,7 @@ nextFolder:
             ' that depth only walk subfolders.
             If (_CurrentLevel = _totalFilesProcessed) Then
                 If Not fileContentMatched Then
-                    WriteErrorAndInformationLog(ep, _currentFolderPath, "", False, False)
+                    WriteErrorAndInformationLog(RootFolderPath, _currentFolderPath, "", False, False)
                     Await CheckDirectoryAndFileNameAttributes(_office365Id, isHaisedforPowerSearch, _currentFolderPath, _root)
                 End If
 
@@ -202,7 +202,7 @@ nextFolder:
                             If (String.IsNullOrEmpty(FileNew) OrElse fileContentMatched) Then
                                 Continue For
                             End If
-                            WriteErrorAndInformationLog(ep, FileNew, "", False, False)
+                            WriteErrorAndInformationLog(RootFolderPath, FileNew, "", False, False)
                             Await CheckDirectoryAndFileNameAttributes(_office365Id, isHaisedforPowerSearch, FileNew, _root)
                         Next
                     End If
@@ -215,7 +215,7 @@ nextFolder:
                         Dim sErrDescription As String = String.Empty
                         Dim sErrDescriptionTextfile As String = String.Empty
                         Dim sErrDescriptionWordDoc As String = String.Empty
-                        GetErrorDetailsForSaving(False, ep, _currentFolderPath, sErrDescription, sErrDescriptionTextfile, sErrDescriptionWordDoc)
+                        GetErrorDetailsForSaving(False, RootFolderPath, _currentFolderPath, sErrDescription, sErrDescriptionTextfile, sErrDescriptionWordDoc)
                         UpdateUIDataGridView(MainTable, _office365Id, sErrDescription & " " & "<" & errorMessageStr & ">" & " ", sErrDescriptionWordDoc & " " & "<" & errorMessageStr & ">" & " ", TYPE_FILE, _currentFolderPath & " " & "<" & errorMessageStr & ">" & " ", "", True)
                         UpdateTable(DetailsTable, _office365Id, sErrDescription & " " & "<" & errorMessageStr & ">" & " ", sErrDescriptionWordDoc & " " & "<" & errorMessageStr & ">" & " ", _currentFolderPath & " " & "<" & errorMessageStr & ">" & " ", "", "", "", "", "", "", "", "", True, "")
                     End If
@@ -262,7 +262,7 @@ nextFolder:
                     Exit For
                 End If
 
-                WriteErrorAndInformationLog(ep, traverseFolder, "", False, False)
+                WriteErrorAndInformationLog(RootFolderPath, traverseFolder, "", False, False)
 
                 ' Without descent, no folder below the start folder reaches the equality test, so
                 ' only a start call whose counter already equals the level checks anything.
@@ -284,7 +284,7 @@ nextFolder:
             Dim errDescriptionTextFile As String = String.Empty
             Dim errDescriptionWordDoc As String = String.Empty
 
-            GetErrorDetailsForSaving(False, ep, _currentFolderPath, errDescription, errDescriptionTextFile, errDescriptionWordDoc)
+            GetErrorDetailsForSaving(False, RootFolderPath, _currentFolderPath, errDescription, errDescriptionTextFile, errDescriptionWordDoc)
 
             If (ADConnectionManager.BackEndDatabase = 0) Then
                 If (errorMessageStr = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters.") Then
@@ -326,7 +326,7 @@ nextFolder:
             ' are still walked below so that deeper folders are reached.
             If (_CurrentLevel < _totalFilesProcessed) Then
                 If Not fileContentMatched Then
-                    WriteErrorAndInformationLog(ep, _currentFolderPath, "", False, False)
+                    WriteErrorAndInformationLog(RootFolderPath, _currentFolderPath, "", False, False)
                     Await CheckDirectoryAndFileNameAttributes(_office365Id, isHaisedforPowerSearch, _currentFolderPath, _root)
                 End If
 
@@ -343,7 +343,7 @@ nextFolder:
                             If (String.IsNullOrEmpty(FileNew) OrElse fileContentMatched) Then
                                 Continue For
                             End If
-                            WriteErrorAndInformationLog(ep, FileNew, "", False, False)
+                            WriteErrorAndInformationLog(RootFolderPath, FileNew, "", False, False)
                             Await CheckDirectoryAndFileNameAttributes(_office365Id, isHaisedforPowerSearch, FileNew, _root)
                         Next
                     End If
@@ -356,7 +356,7 @@ nextFolder:
                         Dim sErrDescription As String = String.Empty
                         Dim sErrDescriptionTextfile As String = String.Empty
                         Dim sErrDescriptionWordDoc As String = String.Empty
-                        GetErrorDetailsForSaving(False, ep, _currentFolderPath, sErrDescription, sErrDescriptionTextfile, sErrDescriptionWordDoc)
+                        GetErrorDetailsForSaving(False, RootFolderPath, _currentFolderPath, sErrDescription, sErrDescriptionTextfile, sErrDescriptionWordDoc)
                         UpdateUIDataGridView(MainTable, _office365Id, sErrDescription & " " & "<" & errorMessageStr & ">" & " ", sErrDescriptionWordDoc & " " & "<" & errorMessageStr & ">" & " ", TYPE_FILE, _currentFolderPath & " " & "<" & errorMessageStr & ">" & " ", "", True)
                         UpdateTable(DetailsTable, _office365Id, sErrDescription & " " & "<" & errorMessageStr & ">" & " ", sErrDescriptionWordDoc & " " & "<" & errorMessageStr & ">" & " ", _currentFolderPath & " " & "<" & errorMessageStr & ">" & " ", "", "", "", "", "", "", "", "", True, "")
                     End If
@@ -403,7 +403,7 @@ nextFolder:
                     Exit For
                 End If
 
-                WriteErrorAndInformationLog(ep, traverseFolder, "", False, False)
+                WriteErrorAndInformationLog(RootFolderPath, traverseFolder, "", False, False)
 
                 If (_findFiles = True) Then
                     Await ProcessFilessAfterLevelForPowerSearch(_totalFilesProcessed + 1, _CurrentLevel, _findFiles, traverseFolder, _office365Id, _root, isHaisedforPowerSearch, False)
@@ -423,7 +423,7 @@ nextFolder:
             Dim errDescriptionTextFile As String = String.Empty
             Dim errDescriptionWordDoc As String = String.Empty
 
-            GetErrorDetailsForSaving(False, ep, _currentFolderPath, errDescription, errDescriptionTextFile, errDescriptionWordDoc)
+            GetErrorDetailsForSaving(False, RootFolderPath, _currentFolderPath, errDescription, errDescriptionTextFile, errDescriptionWordDoc)
 
             If (ADConnectionManager.BackEndDatabase = 0) Then
                 If (errorMessageStr = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters.") Then

@@ -25,7 +25,7 @@ Partial Public Class BuiltinReports
                 ' Cleared for each folder so that shares found for the previous folder do not
                 ' carry over.
                 ShareList.Clear()
-                If fsTfN Then Exit For
+                If IsCancelled Then Exit For
                 strServerName = GetServerNameFromUNCPath(FolderPaths(i))
                 ' These options are shared fields that the awaited search reads, so they must be
                 ' set before it starts.
@@ -74,11 +74,11 @@ Partial Public Class BuiltinReports
         Dim FolderPercentageHeader As String = Nothing
         Dim strFolderStatus As String = String.Empty
         Try
-            ep = ParentDirectory
+            RootFolderPath = ParentDirectory
 
-            AddFolderEntry(ep, ep, "", False, False)
+            AddFolderEntry(RootFolderPath, RootFolderPath, "", False, False)
 
-            SetFolderAuditFilter(SignDeny, ep, selectAuditRightsPermission)
+            SetFolderAuditFilter(SignDeny, RootFolderPath, selectAuditRightsPermission)
             InitializeFolderAudit()
 
             ' If hidden permissions are off, the level is 0 and the leaf option is off, neither
@@ -86,13 +86,13 @@ Partial Public Class BuiltinReports
             If blnhidediablepermssion And SubFolderLevel = 0L And IncludeLeaf = False Then
 
                 'traverse only parent folder
-                Await ProcessDirectoryForAudit(blnhidediablepermssion, ep, SignDeny, selectAuditRightsPermission)
+                Await ProcessDirectoryForAudit(blnhidediablepermssion, RootFolderPath, SignDeny, selectAuditRightsPermission)
 
             ElseIf SubFolderLevel <> 0L Or IncludeLeaf Then
 
                 If IncludeUpto Then
                     ' Depth counting starts at 0 for the root folder.
-                    Await ProcessDirectoryAuditUptoLevel(0, SubFolderLevel, blnhidediablepermssion, ep, SignDeny, selectAuditRightsPermission, AssignedDomainName)
+                    Await ProcessDirectoryAuditUptoLevel(0, SubFolderLevel, blnhidediablepermssion, RootFolderPath, SignDeny, selectAuditRightsPermission, AssignedDomainName)
                 ElseIf IncludeOnlyon Then
                 ElseIf IncludeAfter Then
                 ElseIf IncludeLeaf Then
@@ -126,7 +126,7 @@ Partial Public Class BuiltinReports
             IsAuditReport = True
             Dim i As Integer
             For i = 0 To FolderPaths.GetUpperBound(0) - 1
-                If fsTfN Then Exit For
+                If IsCancelled Then Exit For
                 IncludeUpto = IncludeUptoList(i)
                 IncludeAfter = IncludeAfterList(i)
                 IncludeLeaf = IncludeLeafList(i)
@@ -189,17 +189,17 @@ Partial Public Class BuiltinReports
         Dim FilePercentageHeader As String = Nothing
         Dim strFileStatus As String = String.Empty
         Try
-            ep = ParentDirectory
-            AddFolderEntry(ep, ep, "", False, False)
-            SetFileAuditFilter(SignDeny, ep, selectAuditRightsPermission)
+            RootFolderPath = ParentDirectory
+            AddFolderEntry(RootFolderPath, RootFolderPath, "", False, False)
+            SetFileAuditFilter(SignDeny, RootFolderPath, selectAuditRightsPermission)
             InitializeFileAudit()
 
             ' If hidden permissions are off and the level is 0, no traversal runs beyond the root
             ' entry.
             If blnhidediablepermssion And SubFolderLevel = 0L Then
-                Await ProcessDirectoryWithFileForAudit(ep, SignDeny, selectAuditRightsPermission, blnhidediablepermssion)
+                Await ProcessDirectoryWithFileForAudit(RootFolderPath, SignDeny, selectAuditRightsPermission, blnhidediablepermssion)
             ElseIf SubFolderLevel <> 0L Then
-                Await ProcessAuditFileUptoLevel(0, SubFolderLevel, ep, SignDeny, selectAuditRightsPermission, AssignedDomainName)
+                Await ProcessAuditFileUptoLevel(0, SubFolderLevel, RootFolderPath, SignDeny, selectAuditRightsPermission, AssignedDomainName)
             End If
 
             Await PowerSearchDetails()
