@@ -81,7 +81,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
         ''' <summary>
         ''' Adds or Updates or Deletes the Alert configuration for the given computer
         ''' </summary>
-        Friend Shared Function AddOrUpdateOrDeleteAlertSettings(ByVal p_HostInfo As HostInfo, ByVal p_EventInfoForAlerts As EventInfoForAlerts, ByVal p_Operation As AppConstants.EntryAction, ByVal p_CurrentShareName As String, ByVal p_ClearButtonClicked As Boolean) As Boolean
+        Friend Shared Function AddOrUpdateOrDeleteAlertSettings(ByVal p_HostInfo As Domain, ByVal p_EventInfoForAlerts As EventInfoForAlerts, ByVal p_Operation As AppConstants.EntryAction, ByVal p_CurrentShareName As String, ByVal p_ClearButtonClicked As Boolean) As Boolean
             Try
                 ' In a Boolean function, Return Nothing yields False; the same holds at every
                 ' Return Nothing below.
@@ -297,7 +297,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
         ''' Does nothing when the shared list is Nothing. The host is always appended as a new
         ''' entry, so callers must have checked that it is not already present.
         ''' </summary>
-        Private Shared Sub InitialiseAlertSettings(ByVal p_HostInfo As HostInfo, ByVal p_EventInfoForAlerts As EventInfoForAlerts)
+        Private Shared Sub InitialiseAlertSettings(ByVal p_HostInfo As Domain, ByVal p_EventInfoForAlerts As EventInfoForAlerts)
             If Not m_MissionSettings Is Nothing Then
                 With p_HostInfo
                     Dim l_EventIDSpecDetails As List(Of EventInfoSpecification) = New List(Of EventInfoSpecification)

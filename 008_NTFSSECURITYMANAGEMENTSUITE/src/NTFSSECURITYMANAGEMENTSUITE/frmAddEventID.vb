@@ -23,7 +23,7 @@ Public Class frmAddEventID
     Friend _existingEventIds As List(Of String)
 
     Private _EventIDInformation As Channel.EventInfoForAlerts
-    Private _enumAutoMailMode As DataAccess.AppConstants.EntryAction
+    Private _enumAutoMailMode As NtfsSecurityReports.AppConstants.EntryAction
 
     Dim _EventIDInfo As List(Of Channel.ListenerMissionSettings)
 
@@ -57,7 +57,7 @@ Public Class frmAddEventID
     ''' <param name="listenerpath"></param>
     ''' <param name="objEventID"></param>
     ''' <remarks></remarks>
-    Friend Sub New(ByVal EnumAutoMailMode As DataAccess.AppConstants.EntryAction, ByVal Domain As String, ByVal Server As String, ByVal csvpath As String, ByVal listenerpath As String, ByVal objEventID As Channel.EventInfoForAlerts)
+    Friend Sub New(ByVal EnumAutoMailMode As NtfsSecurityReports.AppConstants.EntryAction, ByVal Domain As String, ByVal Server As String, ByVal csvpath As String, ByVal listenerpath As String, ByVal objEventID As Channel.EventInfoForAlerts)
 
         ' This call is required by the designer.
         InitializeComponent()
@@ -89,7 +89,7 @@ Public Class frmAddEventID
     ''' <remarks></remarks>
     Friend WriteOnly Property ListenerMissions() As List(Of Channel.ListenerMissionSettings)
         Set(ByVal value As List(Of Channel.ListenerMissionSettings))
-            bEditMode = Not (_enumAutoMailMode = DataAccess.AppConstants.EntryAction.ShowProperties)
+            bEditMode = Not (_enumAutoMailMode = NtfsSecurityReports.AppConstants.EntryAction.ShowProperties)
             _EventIDInfo = value
         End Set
     End Property
@@ -140,11 +140,11 @@ Public Class frmAddEventID
 
         Select Case _enumAutoMailMode
 
-            Case DataAccess.AppConstants.EntryAction.Edit, DataAccess.AppConstants.EntryAction.ShowProperties
+            Case NtfsSecurityReports.AppConstants.EntryAction.Edit, NtfsSecurityReports.AppConstants.EntryAction.ShowProperties
 
                 ' Edit gets True: the ID is locked, Select is disabled, Remove is shown and single
                 ' selection is allowed. ShowProperties gets False and everything is read-only.
-                EnableAndDisableControls(_enumAutoMailMode = DataAccess.AppConstants.EntryAction.Edit)
+                EnableAndDisableControls(_enumAutoMailMode = NtfsSecurityReports.AppConstants.EntryAction.Edit)
                 ' Controls are set before values on purpose. Checking SendMailCheckBox below
                 ' raises CheckedChanged, which unlocks the mail fields in Edit but does nothing in
                 ' ShowProperties, so those fields stay read-only there.
@@ -334,7 +334,7 @@ Public Class frmAddEventID
                 ' the Remove button, which is shown only in Edit, changes just the list box. In
                 ' Add, the list box only grows, and btnAddShares_Click keeps _strShareList in step
                 ' with it.
-                If _enumAutoMailMode = DataAccess.AppConstants.EntryAction.Edit Then
+                If _enumAutoMailMode = NtfsSecurityReports.AppConstants.EntryAction.Edit Then
                     _strShareList = ""
                     For Each strLstItem As String In ShareListBox.Items
                         If String.IsNullOrEmpty(_strShareList) Then
@@ -412,7 +412,7 @@ Public Class frmAddEventID
                 IsValidControl(RecipientsTextBox, "IsValidInputs") And _
                 IsValidControl(AlertThresholdTextBox, "IsValidInputs") And IsValidListBox(ShareListBox, "IsValidInputs") Then
 
-                    If _enumAutoMailMode = DataAccess.AppConstants.EntryAction.Add Then
+                    If _enumAutoMailMode = NtfsSecurityReports.AppConstants.EntryAction.Add Then
 
                         If _existingEventIds IsNot Nothing Then
                             If _existingEventIds.Count > 0 Then
@@ -483,7 +483,7 @@ Public Class frmAddEventID
             If IsValidControl(EventIdTextBox, "IsValidInputs") And _
                 IsValidListBox(ShareListBox, "IsValidInputs") Then
 
-                If _enumAutoMailMode = DataAccess.AppConstants.EntryAction.Add Then
+                If _enumAutoMailMode = NtfsSecurityReports.AppConstants.EntryAction.Add Then
 
                     If _existingEventIds IsNot Nothing Then
 
@@ -554,8 +554,8 @@ Public Class frmAddEventID
                                         RecipientsTextBox.Validating, AlertThresholdTextBox.Validating
 
         ' ShowProperties skips validation because all fields are read-only there.
-        If (_enumAutoMailMode = DataAccess.AppConstants.EntryAction.Add) Or _
-            _enumAutoMailMode = DataAccess.AppConstants.EntryAction.Edit Then
+        If (_enumAutoMailMode = NtfsSecurityReports.AppConstants.EntryAction.Add) Or _
+            _enumAutoMailMode = NtfsSecurityReports.AppConstants.EntryAction.Edit Then
 
             If SendMailCheckBox.Checked Then
                 ' Validating never sets e.Cancel, so focus can always leave a field; problems show
@@ -733,7 +733,7 @@ Public Class frmAddEventID
     ''' <remarks></remarks>
     Private Sub lstShare_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ShareListBox.Validating
 
-        If _enumAutoMailMode = DataAccess.AppConstants.EntryAction.Add OrElse _enumAutoMailMode = DataAccess.AppConstants.EntryAction.Edit Then
+        If _enumAutoMailMode = NtfsSecurityReports.AppConstants.EntryAction.Add OrElse _enumAutoMailMode = NtfsSecurityReports.AppConstants.EntryAction.Edit Then
 
             If ShareListBox.Items.Count = 0 Then
                 'Share name mandatory
@@ -786,7 +786,7 @@ Public Class frmAddEventID
                 If lstAlerts.Count > 0 Then
 
                     'To get Distinct Event ID, sender, recipient,threshold and EventID description
-                    If _enumAutoMailMode <> DataAccess.AppConstants.EntryAction.Edit Then
+                    If _enumAutoMailMode <> NtfsSecurityReports.AppConstants.EntryAction.Edit Then
                         ' Event ID suggestions are not set up in Edit, where the ID box is
                         ' read-only.
                         Dim EventIDListSource As New AutoCompleteStringCollection
@@ -830,12 +830,12 @@ Public Class frmAddEventID
                     ' ToString throws if a threshold or description is Nothing. The Catch then
                     ' logs it and leaves the remaining sources unset, while sources already
                     ' assigned stay in place.
-                    ThresholdListSource.AddRange((From threshold In lstAlerts Select threshold.AlertThreshold.ToString).Distinct.ToArray)
+                    ThresholdListSource.AddRange((From threshold In lstAlerts Select strThreshold = threshold.AlertThreshold.ToString).Distinct.ToArray)
                     SetIntellisenseTextBox(AlertThresholdTextBox, ThresholdListSource)
 
                     'To show description
                     Dim DescSource As New AutoCompleteStringCollection
-                    DescSource.AddRange((From Desc In lstAlerts Select Desc.EventIDDescription.ToString).Distinct.ToArray)
+                    DescSource.AddRange((From Desc In lstAlerts Select strDesc = Desc.EventIDDescription.ToString).Distinct.ToArray)
                     SetIntellisenseTextBox(EventDescTextBox, DescSource)
 
 
@@ -872,7 +872,7 @@ Public Class frmAddEventID
 
         ' This guard keeps ShowProperties read-only even when PopulateModifiedValues checks the
         ' box.
-        If _enumAutoMailMode = DataAccess.AppConstants.EntryAction.Add Or _enumAutoMailMode = DataAccess.AppConstants.EntryAction.Edit Then
+        If _enumAutoMailMode = NtfsSecurityReports.AppConstants.EntryAction.Add Or _enumAutoMailMode = NtfsSecurityReports.AppConstants.EntryAction.Edit Then
 
             If SendMailCheckBox.Checked Then
                 SmtpTextBox.ReadOnly = False
@@ -1013,7 +1013,7 @@ Public Class frmAddEventID
     ''' <remarks></remarks>
     Private Function GetFormTitle() As String
 
-        If _enumAutoMailMode = DataAccess.AppConstants.EntryAction.Add Then
+        If _enumAutoMailMode = NtfsSecurityReports.AppConstants.EntryAction.Add Then
             Return strServer.ToUpper & " - " & GetUserOperationSelectionTitle()
         Else
             ' Modes other than Add need EventInfo to be set. Example: server "fs01", ID "4663" in
@@ -1032,13 +1032,13 @@ Public Class frmAddEventID
 
         Select Case _enumAutoMailMode
 
-            Case DataAccess.AppConstants.EntryAction.Add
+            Case NtfsSecurityReports.AppConstants.EntryAction.Add
                 Return TitleStrings.AddTitle
 
-            Case DataAccess.AppConstants.EntryAction.Edit
+            Case NtfsSecurityReports.AppConstants.EntryAction.Edit
                 Return TitleStrings.ModifyTitle
 
-            Case DataAccess.AppConstants.EntryAction.ShowProperties
+            Case NtfsSecurityReports.AppConstants.EntryAction.ShowProperties
                 Return TitleStrings.PropertiesTitle
 
             Case Else
@@ -1093,7 +1093,7 @@ Public Class frmAddEventID
     Private Function WillProceedFileValidationAndAddNewEvent(ByRef EventIDAlreadyExistsMessageShown As Boolean) As Boolean
 
         'to avoid validation
-        If _enumAutoMailMode = DataAccess.AppConstants.EntryAction.ShowProperties Then
+        If _enumAutoMailMode = NtfsSecurityReports.AppConstants.EntryAction.ShowProperties Then
             ' ShowProperties returns True without filling EventInfo, so OK closes the dialog with
             ' DialogResult.OK and the object is left as it was passed in.
             Return True

@@ -398,7 +398,7 @@ Public Class frmEveConfigSettings
 
         'This function navigates the user to miscellaneous button actions: Add, Edit, Delete
 
-        Dim _CurrentConnection As DomainControllerConnection
+        Dim _CurrentConnection As Domain
 
         Dim _Return As Boolean
 
@@ -623,11 +623,11 @@ Public Class frmEveConfigSettings
     ''' Whatever GetUserNamePasswordForDomain leaves in the ByRef credentials goes into the returned
     ''' record, so callers that omit them still get the values there.
     ''' </summary>
-    Private Function CreateDCCRecord(ByVal _strDomainName As String, ByVal _strDCHostName As String, Optional ByRef strUserName As String = "", Optional ByRef StrAuthInfo As String = "") As DomainControllerConnection
+    Private Function CreateDCCRecord(ByVal _strDomainName As String, ByVal _strDCHostName As String, Optional ByRef strUserName As String = "", Optional ByRef StrAuthInfo As String = "") As Domain
 
         ADConnectionManager.GetUserNamePasswordForDomain(_strDomainName, strUserName, StrAuthInfo)
 
-        Dim _DomainControler As New DomainControllerConnection
+        Dim _DomainControler As New Domain
 
         With _DomainControler
 

@@ -59,6 +59,16 @@ Partial Friend Class MainForm
     End Sub
 
     ''' <summary>
+    ''' The hosts and events the listener collects and mails alerts for: OK writes them to
+    ''' Settings\EventLogAlertSettings.xml and has the service pick them up.
+    ''' </summary>
+    Private Sub ShowEventSettings()
+        Using objSettings As New frmEveConfigSettings()
+            objSettings.ShowDialog(Me)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Empties the listener's events table through the analyser, after the user agrees.
     ''' </summary>
     Private Sub ClearListenerHistory()

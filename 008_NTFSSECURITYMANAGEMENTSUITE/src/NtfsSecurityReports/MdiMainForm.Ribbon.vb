@@ -123,6 +123,8 @@ Partial Friend Class MainForm
                 ClearListenerHistory()
             Case "Service Controller"
                 ControlListenerService()
+            Case "Event Settings"
+                ShowEventSettings()
             Case "PowerExportSecurityVulnerabilities"
                 Dim objSVTask As New TaskSettings
                 objSVTask.Mode = "Create"
