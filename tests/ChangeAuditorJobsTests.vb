@@ -1,0 +1,109 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Reflection
+Imports System.ServiceModel
+Imports System.Windows.Forms
+Imports NTFSSecurityManagementSuiteCommon
+Imports NTFSSecurityManagementSuiteCommon.Channel
+Imports NTFSSECURITYMANAGEMENTSUITE
+Imports Xunit
+
+' 008's change-auditor jobs through the program's own forms and classes, on a temporary data
+' folder named by the configuration file the program reads.
+Public Class ChangeAuditorJobsTests
+
+    Private Shared ReadOnly mShell As Assembly = GetType(frmEveConfigSettings).Assembly
+    Private ReadOnly mDataFolder As String
+
+    Public Sub New()
+        Dim strRoot As String = Path.Combine(Path.GetTempPath(), "ChangeAuditorJobsTests-" & Guid.NewGuid().ToString("N"))
+        mDataFolder = Path.Combine(strRoot, "Pelvera NTFS Security Management Suite")
+        Directory.CreateDirectory(Path.Combine(mDataFolder, "Settings"))
+        mGlob.CommonAppDataPath = strRoot
+        mGlob.CommonApplicationPath = Nothing
+        ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = mDataFolder
+        ProductConfiguration.ConfigurationManager.Serialize()
+        ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
+    End Sub
+
+    <Fact>
+    Public Sub EventSettingsAreWrittenAndReadBackByTheService()
+        Dim tOperations As Type = mShell.GetType("NTFSSECURITYMANAGEMENTSUITE.AlertOperations")
+        Dim objHost As Object = Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.Domain"), True)
+        objHost.GetType().GetProperty("DomainName").SetValue(objHost, "DOMAIN1")
+        objHost.GetType().GetProperty("HostName").SetValue(objHost, "HOST1")
+        Dim objEvent As New EventInfoForAlerts("4663", "\\HOST1\Docs", "Yes", "127.0.0.1", "listener@example.com", "admin@example.com", 2, "File accessed")
+
+        ' The settings dialog (no settings yet) with the host and event its Add dialog hands on,
+        ' then its OK.
+        Using frmSettings As New frmEveConfigSettings()
+            Assert.True(CBool(tOperations.GetMethod("AddOrUpdateOrDeleteAlertSettings", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, New Object() {objHost, objEvent, NtfsSecurityReports.AppConstants.EntryAction.Add, "HOST1", True})))
+            Assert.True(CBool(tOperations.GetMethod("NotifySettingsChanged", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, Nothing)))
+        End Using
+
+        ' The listener service reads them back.
+        Dim lstMissions As List(Of ListenerMissionSettings) = Utilities.GetEmailAlertSettingsFromXML()
+        Assert.Equal("HOST1", lstMissions.Single().HostName)
+        Assert.Equal("DOMAIN1", lstMissions(0).DomainName)
+        Dim objSpec As EventInfoSpecification = lstMissions(0).EventIDInfo.Single()
+        Assert.Equal({"4663", "\\HOST1\Docs", "Yes", "127.0.0.1", "admin@example.com"}, {objSpec.EventID, objSpec.ShareName, objSpec.EmailAlertConfigured, objSpec.SMTPServerName, objSpec.Recipients})
+        Assert.Equal(2, objSpec.AlertThreshold)
+        ' A host was added, so the settings watcher asked the analyser to restart the service
+        ' (there is no Windows service here: logged).
+        Dim strLog As String = File.ReadAllText(Path.Combine(mDataFolder, "PelveraNTFSSecurityManagementSuiteErrorLog.Log"))
+        Assert.Contains("Hosts added or removed", strLog)
+        Assert.Contains("SynchronizeService", strLog)
+    End Sub
+
+    <Fact>
+    Public Sub RealTimeViewerShowsTheMessageOfTheStartedService()
+        ' As in ChangeAuditorTests, the WCF round trip runs in its own application domain.
+        Dim objDomain As AppDomain = AppDomain.CreateDomain("EventViewer", Nothing, AppDomain.CurrentDomain.SetupInformation)
+        Try
+            objDomain.DoCallBack(AddressOf ViewTheStartedService)
+            Assert.Contains("Started Processing...", CStr(objDomain.GetData("Viewer")))
+        Finally
+            AppDomain.Unload(objDomain)
+        End Try
+    End Sub
+
+    Private Shared Sub ViewTheStartedService()
+        Dim objTest As New ChangeAuditorJobsTests()
+        Dim objProbe As New TcpListener(IPAddress.Loopback, 0)
+        objProbe.Start()
+        Dim iPort As Integer = CType(objProbe.LocalEndpoint, IPEndPoint).Port
+        objProbe.Stop()
+        Operations.ListenerStatusInfo.WritePortSettingintoXML(iPort)
+
+        Dim objService As New NTFSEventListenerService.ListenerService()
+        Dim tService As Type = GetType(NTFSEventListenerService.ListenerService)
+        tService.GetMethod("OnStart", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(objService, New Object() {New String() {}})
+        Try
+            Using frmViewer As New frmEventViewer("NTFS Listener Service")
+                Dim hWnd As IntPtr = frmViewer.Handle
+                ' The viewer reads the port at load and opens its channel (binding, callback) once
+                ' it sees the Windows service running, which this platform cannot tell.
+                Dim tViewer As Type = GetType(frmEventViewer)
+                tViewer.GetMethod("Form_Load", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frmViewer, New Object() {frmViewer, EventArgs.Empty})
+                Dim objPort As Object = tViewer.GetProperty("IsMonitorPortChanged", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frmViewer)
+                Dim objBinding As NetTcpBinding = CType(tViewer.GetMethod("GetMonitorsBinding", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frmViewer, Nothing), NetTcpBinding)
+                Dim objFactory As New DuplexChannelFactory(Of IMonitorService)(New InstanceContext(New MonitorServiceCallback(frmViewer)), objBinding, New EndpointAddress(String.Format("net.tcp://localhost:{0}/MonitorService", objPort)))
+                Dim objMonitor As IMonitorService = objFactory.CreateChannel()
+                objMonitor.Login()
+                Dim txtEvents As Control = frmViewer.Controls.Find("rtxtEventVwr", True).Single()
+                Dim dtEnd As Date = Now.AddSeconds(10)
+                Do While txtEvents.Text = String.Empty AndAlso Now < dtEnd
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(50)
+                Loop
+                AppDomain.CurrentDomain.SetData("Viewer", txtEvents.Text)
+                objMonitor.Logout()
+                objFactory.Close()
+            End Using
+        Finally
+            tService.GetMethod("OnStop", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(objService, Nothing)
+        End Try
+    End Sub
+
+End Class
