@@ -98,21 +98,21 @@ Partial Friend Class MainForm
             Case "SecurityVulnerabilities"
                 RunSecurityVulnerabilitiesReport()
             Case "Share AllAction"
-                ShowChangeAuditorReport(TaskName, AuditReportType.ShareAllChanges)
+                ShowChangeAuditorReport("Share Activity Reports - (All Changes)", AuditReportType.ShareAllChanges)
             Case "Access Share"
-                ShowChangeAuditorReport(TaskName, AuditReportType.SharesAccess)
+                ShowChangeAuditorReport("Share Activity Reports - (Shares Accessed)", AuditReportType.SharesAccess)
             Case "Added Share"
-                ShowChangeAuditorReport(TaskName, AuditReportType.SharesAdded)
+                ShowChangeAuditorReport("Share Activity Reports - (Shares Added)", AuditReportType.SharesAdded)
             Case "Modified Share"
-                ShowChangeAuditorReport(TaskName, AuditReportType.SharesModified)
+                ShowChangeAuditorReport("Share Activity Reports - (Shares Modified)", AuditReportType.SharesModified)
             Case "Deleted Share"
-                ShowChangeAuditorReport(TaskName, AuditReportType.SharesDeleted)
+                ShowChangeAuditorReport("Share Activity Reports - (Shares Deleted)", AuditReportType.SharesDeleted)
             Case "Permission Change"
-                ShowChangeAuditorReport(TaskName, AuditReportType.PermissionChange)
+                ShowChangeAuditorReport("Permissions Change Report", AuditReportType.PermissionChange)
             Case "File System Change"
-                ShowChangeAuditorReport(TaskName, AuditReportType.FileSystemActivity)
+                ShowChangeAuditorReport("File System Activity Report", AuditReportType.FileSystemActivity)
             Case "Owner Reports"
-                ShowChangeAuditorReport(TaskName, AuditReportType.OwnerChange)
+                ShowChangeAuditorReport("Ownership Change Report", AuditReportType.OwnerChange)
             Case "Users Access Reports"
                 ShowChangeAuditorReport(TaskName, AuditReportType.UserActivity)
             Case "Search Events"
