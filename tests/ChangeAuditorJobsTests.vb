@@ -28,6 +28,60 @@ Public Class ChangeAuditorJobsTests
     End Sub
 
     <Fact>
+    Public Sub AccessShareReportMovesTheChosenHostsListenerRowsThatPassTheQuickFilter()
+        ' The listener tables (the analyser's) and the report tables (the event search's).
+        Dim objAudit As New NTFSChangeAuditorAnalyser.Audit()
+        Assert.True(objAudit.CheckForMDB("ChangeAuditor.dat"))
+        objAudit.StartListeningForEvents()
+        Dim strDatabase As String = mGlob.CurrentPath("ChangeAuditor.dat", True)
+        Dim objSearch As Object = Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.ReportSearchControl"), True)
+        objSearch.GetType().GetProperty("MDBFullPath").SetValue(objSearch, strDatabase)
+        objSearch.GetType().GetMethod("CheckAndCreateDumpTables", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(objSearch, Nothing)
+
+        ' Three shares accessed, as the listener records them.
+        Dim objConnection As Object = CreateObject("ADODB.Connection")
+        Assert.True(mGlob.OpenConnection(objConnection, strDatabase))
+        For Each strRow As String In {"HOST1|alice", "HOST1|bob", "HOST2|alice"}
+            Dim arrRow() As String = strRow.Split("|"c)
+            objConnection.Execute(String.Format("INSERT INTO [NTFS_Listener_Share_Events] ([Host Name], [Domain Name], [ReportGenerated Date], [Change made by], [Change made on], [Share Name], [Local Path], [Object Type], [Change Type], [Client Address], [Property Name], [Old Value], [New Value], [Source], [Category], [Event ID], [Computer], [Description]) " &
+                                                "VALUES ('{0}', 'DOMAIN1', #12/01/2026 10:00:00#, '{1}', #12/01/2026 10:00:00#, '\\{0}\Docs', 'C:\Docs', 'File', 'Accessed', '10.0.0.5', '-', '-', '-', 'Security', 'File Share', '5140', '{0}', 'A network share object was accessed.')", arrRow(0), arrRow(1)), , 128)
+        Next
+
+        ' The Access Share report of HOST1 with the quick filter [Change made by] = alice, as the
+        ' report window hands them to the status updater. Reading the report table back into the
+        ' window's grid goes through OleDb (absent here).
+        Dim objFilter As Object = Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.QuickFilterBuilder"), True)
+        Dim objUpdater As New NTFSChangeAuditorDataCom.ReportStatusupdater()
+        With objUpdater
+            .EventID = "5140"
+            .IsEntireDB = True
+            .ShareSettingsCollection = New List(Of NTFSChangeAuditorDataCom.HostShareSettings) From {New NTFSChangeAuditorDataCom.HostShareSettings With {.HostName = "HOST1", .DomainName = "DOMAIN1", .ShareList = "\\HOST1"}}
+            .MDBName = strDatabase
+            .SourceTable = "NTFS_Listener_Share_Events"
+            .TargetTable = "NTFS_Share_Events_Dumps"
+            .ReportName = "Share Activity Reports - (Shares Accessed)"
+            .QuickFilterQuery = CStr(objFilter.GetType().GetMethod("GetFilterCriteria").Invoke(objFilter, New Object() {"[Change made by]", "=", "alice", [Enum].ToObject(mShell.GetType("NtfsSecurityReports.ReportHelpers+AuditReportType"), 1)}))
+            .MigrateEventsDataToEventsDumpsTable()
+        End With
+
+        Assert.Equal({"HOST1|alice"}, ReadRows(objConnection, "NTFS_Share_Events_Dumps"))
+        Assert.Equal({"HOST1|bob", "HOST2|alice"}, ReadRows(objConnection, "NTFS_Listener_Share_Events"))
+        objConnection.Close()
+    End Sub
+
+    Private Shared Function ReadRows(ByVal objConnection As Object, ByVal strTable As String) As String()
+        Dim lstRows As New List(Of String)
+        Dim objRecordset As Object = CreateObject("ADODB.Recordset")
+        objRecordset.Open("SELECT [Host Name], [Change made by] FROM [" & strTable & "] ORDER BY [Host Name], [Change made by]", objConnection)
+        Do While Not objRecordset.EOF
+            lstRows.Add(objRecordset.Fields(0).Value & "|" & objRecordset.Fields(1).Value)
+            objRecordset.MoveNext()
+        Loop
+        objRecordset.Close()
+        Return lstRows.ToArray()
+    End Function
+
+    <Fact>
     Public Sub EventSettingsAreWrittenAndReadBackByTheService()
         Dim tOperations As Type = mShell.GetType("NTFSSECURITYMANAGEMENTSUITE.AlertOperations")
         Dim objHost As Object = Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.Domain"), True)
