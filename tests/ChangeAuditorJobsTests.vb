@@ -29,6 +29,8 @@ Public Class ChangeAuditorJobsTests
 
     <Fact>
     Public Sub AccessShareReportMovesTheChosenHostsListenerRowsThatPassTheQuickFilter()
+        ' As at the program's start, My.Forms is made before the shell's other types are touched.
+        mShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
         ' The listener tables (the analyser's) and the report tables (the event search's).
         Dim objAudit As New NTFSChangeAuditorAnalyser.Audit()
         Assert.True(objAudit.CheckForMDB("ChangeAuditor.dat"))
