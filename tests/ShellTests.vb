@@ -75,9 +75,8 @@ Public Class ShellTests
 
         For Each objTask As Match In Regex.Matches(strRibbon, "MyControlEventArgs\(\w+, \w+, \w+, ""([^""]+)""\)")
             strTask = objTask.Groups(1).Value
-            ' These two only fold and unfold the ribbon. Event Settings gets its job with branch j11:
-            ' take it off this line then.
-            If strTask = "Collapsed" OrElse strTask = "Expanded" OrElse strTask = "Event Settings" Then Continue For
+            ' These two only fold and unfold the ribbon.
+            If strTask = "Collapsed" OrElse strTask = "Expanded" Then Continue For
             If frmMain Is Nothing OrElse frmMain.IsDisposed Then
                 frmMain = CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.MainForm")), Form)
                 frmMain.Show()
