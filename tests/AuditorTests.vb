@@ -11,16 +11,6 @@ Public Class AuditorTests
         Return strFolder
     End Function
 
-    Private Shared Function TableNames(ByVal strDbFile As String) As List(Of String)
-        Dim lstNames As New List(Of String)
-        Dim objCatalog As Object = CreateObject("ADOX.Catalog")
-        objCatalog.ActiveConnection = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strDbFile
-        For Each objTable As Object In objCatalog.Tables
-            lstNames.Add(objTable.Name)
-        Next
-        Return lstNames
-    End Function
-
     <Fact>
     Public Sub CheckDbCreatesTheReportsDatabase()
         NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess
@@ -118,6 +108,60 @@ Public Class AuditorTests
         Assert.Equal("This file only", objReports.GetApplyTo(0, 0, Path.Combine(strFolder, "gone")))
         Assert.Equal("Subfolders and files only", objReports.GetApplyTo(3, 2, strFolder))
         Assert.Equal("This folder and subfolders", objReports.GetApplyTo(1, 1, strFolder))
+    End Sub
+
+    Private Shared Function CompareRows(ByVal intColumns As Integer, ParamArray arrRows As String()()) As DataTable
+        Dim dtRows As New DataTable
+        For intColumn As Integer = 1 To intColumns
+            dtRows.Columns.Add("C" & intColumn, GetType(String))
+        Next
+        For Each arrRow As String() In arrRows
+            dtRows.Rows.Add(arrRow)
+        Next
+        Return dtRows
+    End Function
+
+    ''' <summary>Runs 004's compare step strMethod on the two tables into strTable of the Comparison database CheckDb makes; returns three columns of its rows joined with "|".</summary>
+    Private Shared Function RunCompare(ByVal strMethod As String, ByVal strTableField As String, ByVal strTable As String, ByVal dtFirst As DataTable, ByVal dtSecond As DataTable, ByVal strColumns As String) As List(Of String)
+        NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess
+        Dim objData As New DataHandler()
+        objData.GStr_Path = NewDataFolder()
+        objData.CheckDb("Comparison")
+        Dim objReports As New NTFSAuditorDataCom.BuiltinReports()
+        objReports.ErrorLogFileName = objData.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+        objReports.DatabaseName = "NTFSSACR.ark"
+        Dim enFlags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        GetType(NTFSAuditorDataCom.BuiltinReports).GetField(strTableField, enFlags).SetValue(objReports, "[" & strTable & "]")
+        GetType(NTFSAuditorDataCom.BuiltinReports).GetMethod(strMethod, enFlags).Invoke(objReports, New Object() {dtFirst, dtSecond})
+
+        Dim lstRows As New List(Of String)
+        Dim objConnection As Object = CreateObject("ADODB.Connection")
+        objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objData.DbName("Comparison"))
+        Dim objRecords As Object = objConnection.Execute("Select " & strColumns & " from [" & strTable & "] order by " & strColumns)
+        Do Until objRecords.EOF
+            lstRows.Add(objRecords.Fields(0).Value & "|" & objRecords.Fields(1).Value & "|" & objRecords.Fields(2).Value)
+            objRecords.MoveNext()
+        Loop
+        objConnection.Close()
+        Return lstRows
+    End Function
+
+    <Fact>
+    Public Sub CompareWithAnExportedReportMarksWhatChanged()
+        Dim dtNow As DataTable = CompareRows(7, {"\\SRV\data", "hr", "Everyone", "Allow", "No", "Read", "This folder only"}, {"\\SRV\data", "hr", "Admins", "Allow", "No", "Full Control", "This folder only"})
+        Dim dtExported As DataTable = CompareRows(7, {"\\SRV\data", "hr", "Everyone", "Allow", "No", "Modify", "This folder only"})
+
+        Assert.Equal(New List(Of String) From {"\\SRV\data(B)|Admins|", "\\SRV\data(B)|Everyone|Modified [Permissions]", "\\SRV\data(C)|Everyone|Modified [Permissions]"},
+                     RunCompare("CompareExportAndSharedFolderDataTables", "MtFKiZ", "tblCompareExportFile-FolderSecurity", dtNow, dtExported, "[Folder Path], [User Name], [Change Type]"))
+    End Sub
+
+    <Fact>
+    Public Sub CompareOfTwoFoldersMatchesAccountsAndKeepsOnlyTheNewOnesUnmarked()
+        Dim dtSource As DataTable = CompareRows(9, {"SRC", "data", "hr", "\\SRC\data", "Everyone", "Read", "Allow", "No", "This folder only"})
+        Dim dtTarget As DataTable = CompareRows(9, {"DST", "data", "hr", "\\DST\data", "Everyone", "Read", "Allow", "No", "This folder only"}, {"DST", "data", "hr", "\\DST\data", "Admins", "Full Control", "Allow", "No", "This folder only"})
+
+        Assert.Equal(New List(Of String) From {"DST|Admins|", "DST|Everyone|Matched", "SRC|Everyone|Matched"},
+                     RunCompare("ComparisonTable", "strCompResultTableName", "tblCompare-FolderSecurity", dtSource, dtTarget, "[Host Name], [User Name], [Change Type]"))
     End Sub
 
     <Fact>

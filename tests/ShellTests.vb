@@ -4,9 +4,10 @@ Imports System.Windows.Forms
 Imports NTFSSecurityManagementSuiteCommon
 Imports Xunit
 
-' 008, the main program's shell: its start (first-run settings, the local database check) and the
-' ribbon's dispatcher. The data folder is a temporary one, named by the configuration file the
-' program reads. The shell's classes are the program's own (Friend), so they are reached by name.
+' 008, the main program's shell: its start (first-run settings, the local database check), the
+' ribbon's dispatcher and the reports pane. The data folder is a temporary one, named by the
+' configuration file the program reads. The shell's classes are the program's own (Friend), so they
+' are reached by name.
 Public Class ShellTests
 
     Private Shared ReadOnly mShell As Reflection.Assembly = Reflection.Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NTFS Security Management Suite.exe"))
@@ -15,17 +16,7 @@ Public Class ShellTests
         Return mShell.GetType("NtfsSecurityReports.StartupModule").GetMethod(strMethod).Invoke(Nothing, objArgs)
     End Function
 
-    Private ReadOnly mDataFolder As String
-
-    Public Sub New()
-        Dim strRoot As String = Path.Combine(Path.GetTempPath(), "ShellTests-" & Guid.NewGuid().ToString("N"))
-        mDataFolder = Path.Combine(strRoot, "Pelvera NTFS Security Management Suite")
-        Directory.CreateDirectory(Path.Combine(mDataFolder, "Settings"))
-        mGlob.CommonAppDataPath = strRoot
-        mGlob.CommonApplicationPath = Nothing
-        ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = mDataFolder
-        ProductConfiguration.ConfigurationManager.Serialize()
-    End Sub
+    Private ReadOnly mDataFolder As String = NewSuiteDataFolder("ShellTests")
 
     <Fact>
     Public Sub FirstRunSettingsAreWrittenAndReadBackAndTheLocalDatabaseIsChecked()
@@ -60,17 +51,30 @@ Public Class ShellTests
         Return lstForms.Count > 0
     End Function
 
-    <Fact(Skip:="Under Mono the Search Events job fails with 'Form cannot be added to the Controls collection that has a valid MDI parent'; the tasks before it pass")>
+    <Fact>
     Public Sub EveryRibbonTaskNameOpensItsJob()
         Dim strRibbon As String = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "023_NTFSSuiteRibbon", "src", "UserControl1.xaml.vb"))
         Dim lstWithoutJob As New List(Of String)
         Dim frmMain As Form = Nothing
+        Dim strTask As String = Nothing
+        ' Another program's application framework that an earlier test made (009's) stays hooked to the
+        ' thread's errors and would end the run: it is set aside while this test runs.
+        Dim fldThreadException As Reflection.FieldInfo = GetType(Application).GetField("ThreadException", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic)
+        Dim objOtherHandlers As Object = fldThreadException.GetValue(Nothing)
+        fldThreadException.SetValue(Nothing, Nothing)
+        ' As the program's UnhandledException handler: an error a job leaves unhandled is kept and the
+        ' program runs on. A Windows API call Mono lacks (user32) counts as the job reached.
+        Dim hndError As New Threading.ThreadExceptionEventHandler(Sub(o, ev) If Not TypeOf ev.Exception Is EntryPointNotFoundException Then lstWithoutJob.Add(strTask & ": " & ev.Exception.Message))
+        AddHandler Application.ThreadException, hndError
+        ' Exit lets go of the start's data handler, as the program does when it ends; it is put back after.
+        Dim fldDataHandler As Reflection.FieldInfo = mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler")
+        Dim objDataHandler As Object = fldDataHandler.GetValue(Nothing)
         ' The program's start makes My.Forms first (My.Forms.MainForm), before any form type that
         ' Mono cannot load is touched.
         mShell.GetType("My.MyProject").GetProperty("Forms", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
 
         For Each objTask As Match In Regex.Matches(strRibbon, "MyControlEventArgs\(\w+, \w+, \w+, ""([^""]+)""\)")
-            Dim strTask As String = objTask.Groups(1).Value
+            strTask = objTask.Groups(1).Value
             ' These two only fold and unfold the ribbon.
             If strTask = "Collapsed" OrElse strTask = "Expanded" Then Continue For
             If frmMain Is Nothing OrElse frmMain.IsDisposed Then
@@ -88,15 +92,48 @@ Public Class ShellTests
                 ' The job was reached, and needs a type Mono lacks (System.Activities for the DAC forms).
                 blnOpened = True
             End Try
-            blnOpened = HideOpenedForms(frmMain) Or blnOpened Or frmMain.IsDisposed OrElse Not frmMain.Visible
+            blnOpened = HideOpenedForms(frmMain) Or blnOpened Or frmMain.IsDisposed
             For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot frmMain).ToList()
                 frmOpen.Dispose()
             Next
             tmrClose.Stop()
-            If Not blnOpened Then lstWithoutJob.Add(strTask)
+            ' Only Exit closes the main window.
+            If Not blnOpened OrElse frmMain.IsDisposed <> (strTask = "Exit") Then lstWithoutJob.Add(strTask)
+            ' Mono leaves the owner disabled when a modal dialog is hidden instead of closed.
+            frmMain.Enabled = True
         Next
+        RemoveHandler Application.ThreadException, hndError
+        fldThreadException.SetValue(Nothing, objOtherHandlers)
+        fldDataHandler.SetValue(Nothing, objDataHandler)
 
         Assert.Empty(lstWithoutJob)
+    End Sub
+
+    <Fact>
+    Public Sub AnActionPaneReportOpensItsWizardOnThatReport()
+        mShell.GetType("My.MyProject").GetProperty("Forms", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
+        Dim frmMain As Form = CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.MainForm")), Form)
+        frmMain.Show()
+        Dim tvwActions As TreeView = CType(frmMain.Controls.Find("TvwActionStandard", True)(0), TreeView)
+        ' The effective-access vulnerability report, whose wizard asks for the accounts first.
+        tvwActions.SelectedNode = tvwActions.Nodes.Find("Report238", True)(0)
+        Dim blnFromPane As Boolean = False
+        Dim blnAccountsStep As Boolean = False
+        Dim tmrClose As New Timer With {.Interval = 500}
+        AddHandler tmrClose.Tick, Sub()
+                                      For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name = "frmSVWizard" AndAlso f.Visible).ToList()
+                                          blnFromPane = CObj(frmOpen).IsInputFromActionPane
+                                          blnAccountsStep = frmOpen.Controls.Find("frSelectAccounts", True)(0).Visible
+                                          frmOpen.Visible = False
+                                      Next
+                                  End Sub
+        tmrClose.Start()
+        CType(frmMain.GetType().GetProperty("cmnuActionOpen", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(frmMain), ToolStripItem).PerformClick()
+        tmrClose.Stop()
+        frmMain.Dispose()
+
+        Assert.True(blnFromPane)
+        Assert.True(blnAccountsStep)
     End Sub
 
 End Class

@@ -98,21 +98,21 @@ Partial Friend Class MainForm
             Case "SecurityVulnerabilities"
                 RunSecurityVulnerabilitiesReport()
             Case "Share AllAction"
-                ShowChangeAuditorReport(TaskName, AuditReportType.ShareAllChanges)
+                ShowChangeAuditorReport("Share Activity Reports - (All Changes)", AuditReportType.ShareAllChanges)
             Case "Access Share"
-                ShowChangeAuditorReport(TaskName, AuditReportType.SharesAccess)
+                ShowChangeAuditorReport("Share Activity Reports - (Shares Accessed)", AuditReportType.SharesAccess)
             Case "Added Share"
-                ShowChangeAuditorReport(TaskName, AuditReportType.SharesAdded)
+                ShowChangeAuditorReport("Share Activity Reports - (Shares Added)", AuditReportType.SharesAdded)
             Case "Modified Share"
-                ShowChangeAuditorReport(TaskName, AuditReportType.SharesModified)
+                ShowChangeAuditorReport("Share Activity Reports - (Shares Modified)", AuditReportType.SharesModified)
             Case "Deleted Share"
-                ShowChangeAuditorReport(TaskName, AuditReportType.SharesDeleted)
+                ShowChangeAuditorReport("Share Activity Reports - (Shares Deleted)", AuditReportType.SharesDeleted)
             Case "Permission Change"
-                ShowChangeAuditorReport(TaskName, AuditReportType.PermissionChange)
+                ShowChangeAuditorReport("Permissions Change Report", AuditReportType.PermissionChange)
             Case "File System Change"
-                ShowChangeAuditorReport(TaskName, AuditReportType.FileSystemActivity)
+                ShowChangeAuditorReport("File System Activity Report", AuditReportType.FileSystemActivity)
             Case "Owner Reports"
-                ShowChangeAuditorReport(TaskName, AuditReportType.OwnerChange)
+                ShowChangeAuditorReport("Ownership Change Report", AuditReportType.OwnerChange)
             Case "Users Access Reports"
                 ShowChangeAuditorReport(TaskName, AuditReportType.UserActivity)
             Case "Search Events"
@@ -123,6 +123,8 @@ Partial Friend Class MainForm
                 ClearListenerHistory()
             Case "Service Controller"
                 ControlListenerService()
+            Case "Event Settings"
+                ShowEventSettings()
             Case "PowerExportSecurityVulnerabilities"
                 Dim objSVTask As New TaskSettings
                 objSVTask.Mode = "Create"
@@ -190,18 +192,22 @@ Partial Friend Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Opens the report flow of the action-pane node: its own Tag or its parent's names the
-    ''' group (BR built-in, DR/dacrpt DAC, SV/svrpt security vulnerabilities).
+    ''' Opens the report flow of the action-pane node's Tag: a group (BR built-in, DR DAC, SV
+    ''' security vulnerabilities) opens its wizard, a report (dacrpt, svrpt) opens it on that report.
     ''' </summary>
     Private Sub mnuActionExecute_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles cmnuActionOpen.Click, cmdOpen.Click
         If TvwActionStandard.SelectedNode Is Nothing Then Exit Sub
         Select Case CStr(TvwActionStandard.SelectedNode.Tag)
             Case "BR"
                 ShowStandardDomainReport()
-            Case "DR", "dacrpt"
+            Case "DR"
                 ShowDacReports()
-            Case "SV", "svrpt"
+            Case "dacrpt"
+                ShowDacReports(TvwActionStandard.SelectedNode)
+            Case "SV"
                 RunSecurityVulnerabilitiesReport()
+            Case "svrpt"
+                RunSecurityVulnerabilitiesReport(TvwActionStandard.SelectedNode)
         End Select
     End Sub
 
