@@ -13,8 +13,7 @@ Public Class CommonJobsTests
     Private Const ANY As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
 
     Public Sub New()
-        ' A temporary data folder, named by the configuration file, as the shell's tests make theirs.
-        Dim objDataFolder As New ShellTests()
+        TestData.NewSuiteDataFolder("CommonJobsTests")
         mGlob.CheckandCreateDatabaseSettings(SettingsFile, "MDB", True, "", "", 0, False, ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, "ShowAll", False, True, False, False)
         ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
         ADConnectionManager.EnumerationMode = 0
