@@ -472,7 +472,7 @@ Public Class frmManagerReport
             End If
 
             ReportViewerSQLQuery = objReports.Query
-            ReportDBName = GObj_DataHandler.DbName("Power Search")
+            ReportDBName = GObj_DataHandler.DbName("Reports")
 
             ReportHeaderName = mBRSelectionInfoObject.ReportName
 
