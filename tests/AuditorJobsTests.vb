@@ -1,0 +1,159 @@
+Option Strict Off
+
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports NTFSSecurityManagementSuiteCommon
+Imports NTFSSECURITYMANAGEMENTSUITE
+Imports Xunit
+
+' 008, the auditor jobs of the main program: each opened through the main window's dispatcher
+' (RunRibbonTask) and driven in code as a user would, in a temporary data folder. Domains, shares
+' and ACLs are absent here: a wizard is followed to where it reads them; the report windows show
+' rows stored in the local database, put there as the collectors write them.
+Public Class AuditorJobsTests
+
+    Private Shared ReadOnly mShell As Assembly = GetType(frmBRWizardForPermission).Assembly
+    Private ReadOnly mDataFolder As String
+    Private ReadOnly mMessages As New List(Of String)
+    ' A shared folder as the wizards take it (\\server\share); MONO_IOMAP maps it to /tmp/...
+    Private ReadOnly mShare As String
+
+    Public Sub New()
+        Dim strRoot As String = Path.Combine(Path.GetTempPath(), "AuditorJobsTests-" & Guid.NewGuid().ToString("N"))
+        mDataFolder = Path.Combine(strRoot, "Pelvera NTFS Security Management Suite")
+        Directory.CreateDirectory(Path.Combine(mDataFolder, "Settings"))
+        Directory.CreateDirectory(Path.Combine(strRoot, "Share"))
+        mShare = "\\" & strRoot.Trim("/"c).Replace("/", "\") & "\Share"
+        mGlob.CommonAppDataPath = strRoot
+        mGlob.CommonApplicationPath = Nothing
+        ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = mDataFolder
+        ProductConfiguration.ConfigurationManager.Serialize()
+        ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
+        mShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        mShell.GetType("NtfsSecurityReports.StartupModule").GetMethod("Initialize").Invoke(Nothing, Nothing)
+        mShell.GetType("NtfsSecurityReports.StartupModule").GetMethod("CheckMDAC").Invoke(Nothing, Nothing)
+    End Sub
+
+    Private Shared Function Call_(ByVal objTarget As Object, ByVal strMethod As String, ByVal ParamArray objArgs() As Object) As Object
+        Return objTarget.GetType().GetMethod(strMethod, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).Invoke(objTarget, objArgs)
+    End Function
+
+    Private Shared Function Field(ByVal objTarget As Object, ByVal strName As String) As Object
+        Dim objField As FieldInfo = objTarget.GetType().GetField(strName, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic)
+        If objField Is Nothing Then Return objTarget.GetType().GetProperty(strName, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).GetValue(objTarget)
+        Return objField.GetValue(objTarget)
+    End Function
+
+    ''' <summary>
+    ''' Runs one ribbon task on a new main window. The first form the job shows is handed to
+    ''' drive (inside its modal loop); message boxes it raises meanwhile are noted and closed.
+    ''' The main window is handed back.
+    ''' </summary>
+    Private Function RunTask(ByVal strTask As String, ByVal drive As Action(Of Form)) As Form
+        Dim frmMain As Form = CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.MainForm")), Form)
+        Dim frmDriven As Form = Nothing
+        Dim lstActivated As New List(Of Form)
+        frmMain.Show()
+        ' Two timers: Mono does not tick a timer again while its own tick runs, and the driven
+        ' steps may raise message boxes.
+        Dim tmrDrive As New Timer With {.Interval = 300}
+        Dim tmrClose As New Timer With {.Interval = 300}
+        AddHandler tmrClose.Tick, Sub()
+                                      For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                          If frmOpen Is frmMain OrElse frmOpen Is frmDriven OrElse Not frmOpen.Visible OrElse frmOpen.MdiParent IsNot Nothing Then Continue For
+                                          ' The progress dialog runs its collector once activated: Xvfb has no window manager to activate it.
+                                          If frmOpen.GetType().Name = "ProgressDialog" Then
+                                              If lstActivated.Contains(frmOpen) Then Continue For
+                                              lstActivated.Add(frmOpen)
+                                              Call_(frmOpen, "frmProgressDialog_Activated", frmOpen, EventArgs.Empty)
+                                              Continue For
+                                          End If
+                                          If frmOpen.GetType().Namespace = "System.Windows.Forms" Then
+                                              mMessages.Add(CStr(frmOpen.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)?.GetValue(frmOpen)))
+                                          ElseIf frmDriven IsNot Nothing Then
+                                              mMessages.Add(frmOpen.GetType().Name)
+                                          Else
+                                              Continue For
+                                          End If
+                                          frmOpen.Visible = False
+                                      Next
+                                  End Sub
+        AddHandler tmrDrive.Tick, Sub()
+                                      For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                          If frmOpen Is frmMain OrElse Not frmOpen.Visible OrElse frmOpen.MdiParent IsNot Nothing OrElse frmOpen.GetType().Namespace = "System.Windows.Forms" Then Continue For
+                                          tmrDrive.Stop()
+                                          frmDriven = frmOpen
+                                          drive(frmOpen)
+                                          frmOpen.Visible = False
+                                          Exit For
+                                      Next
+                                  End Sub
+        tmrDrive.Start()
+        tmrClose.Start()
+        CObj(frmMain).RunRibbonTask(strTask)
+        tmrDrive.Stop()
+        tmrClose.Stop()
+        Return frmMain
+    End Function
+
+    ''' <summary>Runs SQL on one of the program's local database files.</summary>
+    Private Shared Sub Execute(ByVal strDbFile As String, ByVal ParamArray strSql() As String)
+        Dim objConnection As Object = CreateObject("ADODB.Connection")
+        objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strDbFile)
+        For Each strStatement As String In strSql
+            objConnection.Execute(strStatement)
+        Next
+        objConnection.Close()
+    End Sub
+
+    Private Shared Function Scalar(ByVal strDbFile As String, ByVal strSql As String) As Object
+        Dim objConnection As Object = CreateObject("ADODB.Connection")
+        objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strDbFile)
+        Dim objRecords As Object = objConnection.Execute(strSql)
+        Scalar = If(objRecords.EOF, Nothing, objRecords.Fields(0).Value)
+        objConnection.Close()
+    End Function
+
+    Private Shared ReadOnly Property DataHandler As NTFSAuditorManager.DataHandler
+        Get
+            Return mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler").GetValue(Nothing)
+        End Get
+    End Property
+
+    <Fact>
+    Public Sub BuiltinPermissionReport_SavesTheChosenShareAndShowsItsStoredRows()
+        Dim objInfo As BuiltinReportSelectionInfo = Nothing
+        Dim strLocalShare As String = "\\localhost\data"
+        DataHandler.CheckDb("Reports")
+        ' Rows as the folder collector stores them for a share on this computer.
+        Execute(DataHandler.DbName("Reports"),
+                "Insert into [tblFolders-UserGroups] ([Host Name], [Share Name], [Sub-Folders], [Folder Path], [Owner], [Full Path]) values ('LOCALHOST', 'data', 'hr', '\\localhost\data', 'admin', '\\localhost\data\hr')",
+                "Insert into [tblFolders-UserGroups-FolderSecurity] ([Host Name], [SecShareName], [SecFolderName], [SecFolderPath], [User Name], [Security], [Access Type]) values ('LOCALHOST', 'data', 'hr', '\\localhost\data', 'Everyone', 'Read', 'Allow')")
+
+        Dim frmMain As Form = RunTask("BuitinPermissionsReport", Sub(frmWizard)
+                                                                    Dim tvwReports As TreeView = Field(frmWizard, "tvwBuiltinReport")
+                                                                    tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes.Find("Report211", False)(0)
+                                                                    objInfo = Field(frmWizard, "_reportSelection")
+                                                                    Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                                                    ' The share is looked up on the network: absent here.
+                                                                    CType(Field(frmWizard, "txtFolderPath"), TextBox).Text = strLocalShare
+                                                                    Call_(frmWizard, "AddFolder", Nothing, EventArgs.Empty)
+                                                                    ' The row Add Folder makes once the share answers.
+                                                                    Call_(frmWizard, "AddShareRow", Field(frmWizard, "grdFolders"), strLocalShare, Field(frmWizard, "_selectedShares"), "WORKGROUP")
+                                                                    ' The domain tree (Active Directory, absent) as it lists an unexpanded domain.
+                                                                    CType(Field(frmWizard, "tvwSharedFolderListServers"), TreeView).Nodes.Add("WORKGROUP").Nodes.Add("", "", "torch")
+                                                                    Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                                                End Sub)
+
+        Assert.Equal(New String() {"Unable to access """ & strLocalShare & """"}, mMessages.ToArray())
+        Assert.Equal("Report211", objInfo.ReportKey)
+        Assert.False(objInfo.IsDialogCancelled)
+        Assert.Equal(strLocalShare, objInfo.SharedFolderList(0))
+        Assert.Equal(strLocalShare, Scalar(DataHandler.DbName("Reports"), "Select [Folder Path] from [tblSharedFoldersList] where [ReportID] = 'Report211'"))
+        ' The window fills its grid through OleDb (Jet), absent here: its query is run on the stored rows.
+        Dim frmReport As Object = frmMain.MdiChildren.Single()
+        Assert.Equal("\\localhost\data\hr", Scalar(frmReport.ReportDBName, frmReport.ReportViewerSQLQuery))
+    End Sub
+
+End Class
