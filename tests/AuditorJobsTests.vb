@@ -12,6 +12,7 @@ Imports Xunit
 ' and ACLs are absent here: a wizard is followed to where it reads them; the report windows show
 ' rows stored in the local database, put there as the collectors write them.
 Public Class AuditorJobsTests
+    Implements IDisposable
 
     Private Shared ReadOnly mShell As Assembly = GetType(frmBRWizardForPermission).Assembly
     Private ReadOnly mDataFolder As String
@@ -33,6 +34,12 @@ Public Class AuditorJobsTests
         mShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
         mShell.GetType("NtfsSecurityReports.StartupModule").GetMethod("Initialize").Invoke(Nothing, Nothing)
         mShell.GetType("NtfsSecurityReports.StartupModule").GetMethod("CheckMDAC").Invoke(Nothing, Nothing)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
+            frmOpen.Dispose()
+        Next
     End Sub
 
     Private Shared Function Call_(ByVal objTarget As Object, ByVal strMethod As String, ByVal ParamArray objArgs() As Object) As Object
@@ -154,6 +161,53 @@ Public Class AuditorJobsTests
         ' The window fills its grid through OleDb (Jet), absent here: its query is run on the stored rows.
         Dim frmReport As Object = frmMain.MdiChildren.Single()
         Assert.Equal("\\localhost\data\hr", Scalar(frmReport.ReportDBName, frmReport.ReportViewerSQLQuery))
+    End Sub
+
+    <Fact>
+    Public Sub SecurityVulnerabilities_SavesTheChosenShareAndCollectsIt()
+        Dim objInfo As BuiltinReportSelectionInfo = Nothing
+        Dim strLocalShare As String = "\\localhost\data"
+        Dim frmMain As Form = RunTask("SecurityVulnerabilities", Sub(frmWizard)
+                                                                    Dim tvwReports As TreeView = Field(frmWizard, "tvwSecurityReport")
+                                                                    tvwReports.SelectedNode = tvwReports.Nodes.Find("Report232", True)(0)
+                                                                    objInfo = Field(frmWizard, "_selectedReport")
+                                                                    Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                                                    CType(Field(frmWizard, "txtFolderPath"), TextBox).Text = strLocalShare
+                                                                    Call_(frmWizard, "AddFolder", Nothing, EventArgs.Empty)
+                                                                    Call_(frmWizard, "AddSharedFolderToListview", Field(frmWizard, "FolderGridView"), strLocalShare, Field(frmWizard, "SharedFolders"), "WORKGROUP")
+                                                                    Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                                                End Sub)
+
+        Assert.Equal(New String() {"Unable to access """ & strLocalShare & """"}, mMessages.ToArray())
+        Assert.False(objInfo.IsDialogCancelled)
+        Assert.Equal(strLocalShare, objInfo.SharedFolderList(0))
+        Assert.Equal(strLocalShare, Scalar(DataHandler.DbName("Vulnerabilities"), "Select [Folder Path] from [tblSharedFoldersList] where [ReportID] = 'Report232'"))
+        ' The collector reads the share (absent here), so the window reports no rows.
+        Dim frmReport As Object = frmMain.MdiChildren.Single()
+        Assert.Equal("Status: Failed", frmReport.lblStatus.Text)
+    End Sub
+
+    <Fact>
+    Public Sub PermissionPowerSearch_SavesTheSearchAndOpensItsReport()
+        Dim objInfo As BuiltinReportSelectionInfo = Nothing
+        Dim strLocalShare As String = "\\localhost\data"
+        Dim frmMain As Form = RunTask("PermissionPowerSearch", Sub(frmWizard)
+                                                                  objInfo = Field(frmWizard, "_reportSelection")
+                                                                  CType(Field(frmWizard, "txtFolderPath"), TextBox).Text = strLocalShare
+                                                                  Call_(frmWizard, "AddFolderButton_Click", Nothing, EventArgs.Empty)
+                                                                  Call_(frmWizard, "AddShareRow", Field(frmWizard, "GridFolderList"), strLocalShare, Field(frmWizard, "_selectedShares"), "WORKGROUP")
+                                                                  For intStep As Integer = 1 To 4
+                                                                      Call_(frmWizard, "NextButton_Click", Nothing, EventArgs.Empty)
+                                                                  Next
+                                                                  CType(Field(frmWizard, "ExcludeTextBox"), TextBox).Text = "Shares of localhost"
+                                                                  Call_(frmWizard, "NextButton_Click", Nothing, EventArgs.Empty)
+                                                              End Sub)
+
+        Assert.Equal(New String() {"Unable to access """ & strLocalShare & """"}, mMessages.ToArray())
+        Assert.False(objInfo.IsDialogCancelled)
+        Assert.Equal("Shares of localhost", objInfo.SearchReportName)
+        ' The report window opens on the search and collects its share (absent here).
+        Assert.Equal("Power Search Reports - Shares of localhost", frmMain.MdiChildren.Single().Text)
     End Sub
 
 End Class

@@ -1,5 +1,5 @@
 Namespace NTFSSECURITYMANAGEMENTSUITE
-Partial Public Class frmBuiltinReport
+Partial Public Class frmPowerSearchReports
     Inherits System.Windows.Forms.Form
 
 #Region "Fetch Collected Data into Datagrid"
@@ -11,11 +11,12 @@ Partial Public Class frmBuiltinReport
         objProcessingDlg.ShowProgressBar(False)
         objProcessingDlg.ShowCancelButton(True)
         objProcessingDlg.SetTitle("Collecting data...")
+        Dim dybrb As String
         dybrb = String.Empty
-        dybrb = avg.ReportKey
+        dybrb = gobjBuiltinReportSelectionInfo.ReportKey
         ' Collection is awaited before the dialog closes, so the grid refresh only runs after all
         ' report data is in.
-        Await CollectReportAsync(isReferesh)
+        Await CollectReport(isReferesh)
         objProcessingDlg.CloseDialog()
         Grd1.Refresh()
     End Function

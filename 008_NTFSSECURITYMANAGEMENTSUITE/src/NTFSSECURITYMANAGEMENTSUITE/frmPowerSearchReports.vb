@@ -9,7 +9,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
 ''' Report window for a saved power search. It shows results in a grid and rebuilds export and
 ''' e-mail queries from the stored search selections.
 ''' </summary>
-Public Class frmPowerSearchReports
+Partial Public Class frmPowerSearchReports
     Private Const C_Module = "NTFSSecurityManagementSuite-Main-frmPowerSearchReports"
     Dim gStr_ReportHeaderName As String
     Dim gStr_ReportViewerSQLQuery As String
@@ -350,7 +350,7 @@ Public Class frmPowerSearchReports
         'Purpose   : Collects Data
         'Arguments : Refresh
         'Returns   : None
-
+        Await CollectAndDisplayReportAsync()
     End Sub
 
 
@@ -372,6 +372,27 @@ Public Class frmPowerSearchReports
         'Purpose   : Collects Data
         'Arguments : Refresh
         'Returns   : None
+        ' The search's shared folders are collected by the auditor's Reports (015, through 004),
+        ' with the permissions chosen in the wizard; the grid then shows what it stored.
+        Dim objReports As New NTFSAuditorManager.Reports
+        objReports.GObj_DataHandler = GObj_DataHandler
+        GObj_DataHandler.GStr_Tab = "Reports-" & gobjBuiltinReportSelectionInfo.ReportKey
+        Call FraStatusVisible(True)
+        objReports.CurrentWindowHandle = Me.Handle.ToString()
+        objReports.ConnectionMGRObject = mVariables.gobjConnectionMGR
+        objReports.IsSearchReport = True
+        objReports.ReportName = gobjBuiltinReportSelectionInfo.SearchReportName
+        objReports.SelectedAceTypes = gobjBuiltinReportSelectionInfo.SelectedAceTypes
+        objReports.BasicPermissions = gobjBuiltinReportSelectionInfo.BasicPermissions
+        objReports.AdvancedPermissions = gobjBuiltinReportSelectionInfo.AdvancedPermissions
+        objReports.CommonPermissions = gobjBuiltinReportSelectionInfo.CommonPermissions
+        objReports.IncludeFiles = gobjBuiltinReportSelectionInfo.IncludeFiles
+        objReports.ExactPermissions = gobjBuiltinReportSelectionInfo.ExactPermissions
+        objReports.InheritanceMode = gobjBuiltinReportSelectionInfo.InheritanceMode
+        objReports.IsAuditReport = gobjBuiltinReportSelectionInfo.IsAuditReport
+        objReports.AuditReportInfoSelection = ASACLInfo
+        objReports.Collect(gobjBuiltinReportSelectionInfo.ReportKey, objProcessingDlg.GetCancelDialogHWND, blnRefresh, , , , gobjBuiltinReportSelectionInfo.SharedFolderList, , , True)
+        Call RefreshGridWithoutCollection(False)
     End Function
 
     Private Sub tbrTools_ButtonClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles refreshex.Click, preview.Click, print.Click, export.Click, filter.Click, customize.Click, exportplus.Click, printplus.Click, favorites.Click, email.Click
