@@ -207,7 +207,82 @@ Public Class AuditorJobsTests
         Assert.False(objInfo.IsDialogCancelled)
         Assert.Equal("Shares of localhost", objInfo.SearchReportName)
         ' The report window opens on the search and collects its share (absent here).
-        Assert.Equal("Power Search Reports - Shares of localhost", frmMain.MdiChildren.Single().Text)
+        Assert.Same(objInfo, CType(frmMain.MdiChildren.Single(), frmPowerSearchReports).BRSelectionInfoObject)
+    End Sub
+
+    ''' <summary>The power search job as a user runs it on a share of this computer, saving it under a name.</summary>
+    Private Sub RunPowerSearch(ByVal strShare As String, ByVal strName As String)
+        RunTask("PermissionPowerSearch", Sub(frmWizard)
+                                             CType(Field(frmWizard, "txtFolderPath"), TextBox).Text = strShare
+                                             Call_(frmWizard, "AddFolderButton_Click", Nothing, EventArgs.Empty)
+                                             ' The row Add Folder makes once the share answers (absent here).
+                                             Call_(frmWizard, "AddShareRow", Field(frmWizard, "GridFolderList"), strShare, Field(frmWizard, "_selectedShares"), "WORKGROUP")
+                                             For intStep As Integer = 1 To 4
+                                                 Call_(frmWizard, "NextButton_Click", Nothing, EventArgs.Empty)
+                                             Next
+                                             CType(Field(frmWizard, "ExcludeTextBox"), TextBox).Text = strName
+                                             Call_(frmWizard, "NextButton_Click", Nothing, EventArgs.Empty)
+                                         End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SavedPowerSearch_ListsTheSavedSearchAndRunsItsShares()
+        RunPowerSearch("\\localhost\data", "Shares of localhost")
+        mMessages.Clear()
+        Dim lstSaved As New List(Of String)
+        Dim frmMain As Form = RunTask("SavedPowerSearch", Sub(frmSaved)
+                                                             Dim lvwSaved As ListView = Field(frmSaved, "lstSavedReports")
+                                                             lstSaved.AddRange(lvwSaved.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+                                                             lvwSaved.Items(0).Selected = True
+                                                             Call_(frmSaved, "cmdGenerate_Click", Nothing, EventArgs.Empty)
+                                                         End Sub)
+
+        Assert.Equal(New String() {"Shares of localhost"}, lstSaved.ToArray())
+        Dim objInfo As BuiltinReportSelectionInfo = CType(frmMain.MdiChildren.Single(), frmPowerSearchReports).BRSelectionInfoObject
+        Assert.Equal("Shares of localhost", objInfo.SearchReportName)
+        Assert.Equal("\\localhost\data", objInfo.SharedFolderList(0))
+    End Sub
+
+    <Fact>
+    Public Sub DacReports_StopAtTheWindowsVersionGate()
+        Dim frmMain As Form = RunTask("DACReports", Sub(frmWizard)
+                                                    End Sub)
+        Assert.Equal(New String() {"The DAC Reports can run on Windows 8, Windows Server 2012 and later version computers only."}, mMessages.ToArray())
+        Assert.Empty(frmMain.MdiChildren)
+    End Sub
+
+    <Fact>
+    Public Sub Compare_WithNoOptionChosenAsksForOne()
+        Dim blnCancelled As Boolean
+        RunTask("Compare", Sub(frmWizard)
+                               Call_(frmWizard, "cmdCancel_Click", Nothing, EventArgs.Empty)
+                               CType(Field(frmWizard, "CompareSharesRadio"), RadioButton).Checked = True
+                               Call_(frmWizard, "cmdCancel_Click", Nothing, EventArgs.Empty)
+                               CType(Field(frmWizard, "txtBase"), TextBox).Text = "\\localhost\data"
+                               CType(Field(frmWizard, "CompareTextBox"), TextBox).Text = "\\localhost\data"
+                               Call_(frmWizard, "cmdCancel_Click", Nothing, EventArgs.Empty)
+                               Call_(frmWizard, "OnCloseClick", Nothing, EventArgs.Empty)
+                           End Sub)
+        Assert.Equal(New String() {"Select at least one compare ACLs option", "Specify two different shared folders"}, mMessages.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub SecurityViewer_OpensInTheMainWindow()
+        Dim frmMain As Form = RunTask("SecurityViewer", Sub(frmAny)
+                                                        End Sub)
+        Assert.Equal("Security Viewer", frmMain.MdiChildren.Single().Text)
+    End Sub
+
+    <Fact>
+    Public Sub BuiltinPermissionReport_AccountReportWithNoAccountAsksForOne()
+        RunTask("BuitinPermissionsReport", Sub(frmWizard)
+                                              Dim tvwReports As TreeView = Field(frmWizard, "tvwBuiltinReport")
+                                              tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes.Find("Report221", False)(0)
+                                              Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                              CType(Field(frmWizard, "grdSelectedAccounts"), DataGridView).Rows.Add("Click here to add user or group accounts")
+                                              Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                          End Sub)
+        Assert.Equal(New String() {"Select at least one user/group account."}, mMessages.ToArray())
     End Sub
 
 End Class
