@@ -58,7 +58,9 @@ Public Class AuditorJobsTests
     ''' The main window is handed back.
     ''' </summary>
     Private Function RunTask(ByVal strTask As String, ByVal drive As Action(Of Form)) As Form
-        Dim frmMain As Form = CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.MainForm")), Form)
+        ' The program's one main window (My.Forms.MainForm), which the report windows name.
+        Dim objForms As Object = mShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        Dim frmMain As Form = objForms.GetType().GetProperty("MainForm").GetValue(objForms)
         Dim frmDriven As Form = Nothing
         Dim lstActivated As New List(Of Form)
         frmMain.Show()
@@ -277,7 +279,7 @@ Public Class AuditorJobsTests
     Public Sub BuiltinPermissionReport_AccountReportWithNoAccountAsksForOne()
         RunTask("BuitinPermissionsReport", Sub(frmWizard)
                                               Dim tvwReports As TreeView = Field(frmWizard, "tvwBuiltinReport")
-                                              tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes.Find("Report221", False)(0)
+                                              tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes.Cast(Of TreeNode).First(Function(n) CInt(n.Name.Replace("Report", "")) > 220)
                                               Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
                                               CType(Field(frmWizard, "grdSelectedAccounts"), DataGridView).Rows.Add("Click here to add user or group accounts")
                                               Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
