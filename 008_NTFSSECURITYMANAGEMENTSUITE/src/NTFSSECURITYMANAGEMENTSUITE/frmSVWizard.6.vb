@@ -516,24 +516,5 @@ Partial Public Class frmSVWizard
         End Try
     End Sub
 
-    ''' <summary>
-    ''' Adds the checked share nodes below PresentNode, at any depth, to the folder grid the way
-    ''' CollectSelectedShares adds the top nodes.
-    ''' </summary>
-    Public Sub SearchSharesSubNodes(ByRef PresentNode As TreeNode, ByVal blnIsCancelled As Boolean, ByVal blnCollect As Boolean)
-        Dim strTuple As String
-        For Each objNode As TreeNode In PresentNode.Nodes
-            strTuple = CStr(objNode.Tag)
-            If Not blnIsCancelled And objNode.ImageKey = "checked1" AndAlso Not String.IsNullOrEmpty(strTuple) AndAlso strTuple.StartsWith("*$^&@") Then
-                If (objNode.Parent.Parent.Tag = "WKC" Or objNode.Parent.Parent.Tag = "DC" Or objNode.Parent.Parent.Tag = "SERVER") Then
-                    AddSharedFolderToListview(FolderGridView, objNode.Text, SharedFolders, objNode.Parent.Parent.Parent.Text)
-                Else
-                    AddSharedFolderToListview(FolderGridView, objNode.Text, SharedFolders, objNode.Parent.Parent.Text)
-                End If
-            End If
-            SearchSharesSubNodes(objNode, blnIsCancelled, blnCollect)
-        Next
-    End Sub
-
 End Class
 End Namespace

@@ -157,24 +157,6 @@ Partial Public Class frmSVWizard
 
 #End Region
 
-    ''' <summary>
-    ''' The import button of the folder step (as the DAC copy holds it): the chosen text/CSV file of
-    ''' UNC paths is read by Prepare while the progress dialog shows.
-    ''' </summary>
-    Private Sub ImportFolderListClick(ByVal sender As Object, ByVal e As EventArgs) Handles cmdImportFolderUNCPathFromFile.Click
-        My.Forms.MainForm.dlgOpenFile.FileName = ""
-        My.Forms.MainForm.dlgOpenFile.Filter = "Text And CSV Documents (*.txt,*.csv)| *.txt;*.csv"
-        _importFilePath = String.Empty
-        If My.Forms.MainForm.dlgOpenFile.ShowDialog() = System.Windows.Forms.DialogResult.OK Then _importFilePath = My.Forms.MainForm.dlgOpenFile.FileName
-        If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(_importFilePath) Then
-            mobjProcessingDialog = New NtfsSecurityReports.ProgressDialogController
-            mobjProcessingDialog.DialogCaption = "Importing..."
-            mobjProcessingDialog.DataCollectorObject = Me
-            mobjProcessingDialog.ProgressDialog = My.Forms.ProgressDialog
-            mobjProcessingDialog.ShowDialog()
-        End If
-    End Sub
-
 #Region "Prepare Folder Selection"
 
     Sub Prepare()

@@ -104,7 +104,6 @@ Partial Public Class frmSVWizard
     Dim _currentDescription As String = String.Empty
 
     Dim _isLoaded As Boolean = False
-    Private WithEvents mobjProcessingDialog As NtfsSecurityReports.ProgressDialogController
     Dim _isSorted As Boolean = False
     Dim _isDirty As Boolean = False
     Dim _isCustomized As Boolean = False

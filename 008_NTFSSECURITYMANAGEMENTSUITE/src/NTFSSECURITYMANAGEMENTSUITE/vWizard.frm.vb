@@ -1,5 +1,6 @@
 Imports System.ComponentModel
 Imports NTFSSecurityManagementSuiteCommon
+Imports NtfsSecurityReports
 Namespace NTFSSECURITYMANAGEMENTSUITE
 Partial Public Class frmSVWizard
     Inherits System.Windows.Forms.Form
