@@ -187,15 +187,15 @@ Partial Public Class frmBRWizardForPermission
         InitializeUsersListView()
         InitializeServerTree(tvwSelected)
         InitializeFolderListView(grdFolders, False)
+        LoadReportCategory(_reportSelection.ReportCategory)
+        tvwBuiltinReport.ExpandAll()
+        tvwBuiltinReport.SelectedNode = tvwBuiltinReport.Nodes(0)
         fraReportSelection.Visible = True
         fraReportSelection.BringToFront()
         frUserListServerSelection.Visible = False
         frShareListServerSelection.Visible = False
         frSelectAccounts.Visible = False
         frFolders.Visible = False
-        LoadReportCategory(_reportSelection.ReportCategory)
-        tvwBuiltinReport.ExpandAll()
-        tvwBuiltinReport.SelectedNode = tvwBuiltinReport.Nodes(0)
         UpdateStepPrompts()
         Cursor.Current = Cursors.Default
     End Sub

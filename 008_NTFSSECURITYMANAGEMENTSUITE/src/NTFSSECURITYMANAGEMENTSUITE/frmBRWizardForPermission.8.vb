@@ -188,13 +188,8 @@ Partial Public Class frmBRWizardForPermission
         Public RowIndex As Integer
 
         Public Sub AddAccountRow()
-            RowIndex = Grid.Rows.Add
-            Grid.Rows(RowIndex).Cells(0).Value = AccountName
-            Grid.Rows(RowIndex).Cells(1).Value = AccountDetail
-            Grid.Rows(RowIndex).Cells(2).Value = "Remove"
-            Grid.Rows(RowIndex).Cells(2).Style.ForeColor = Color.Blue
-            Grid.Rows(RowIndex).Cells(2).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
-            Grid.Rows(RowIndex).Tag = AccountSid
+            ' On the grid's own thread the form's AddRowToGrid adds the row itself.
+            CType(Grid.FindForm(), frmBRWizardForPermission).AddRowToGrid(Grid, AccountName, AccountDetail, AccountSid)
         End Sub
     End Class
 

@@ -192,14 +192,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
             End Set
         End Property
 
-        Public Property IsInputFromActionPane() As Boolean
-            Get
-                Return _isBusy
-            End Get
-            Set(ByVal value As Boolean)
-                _isBusy = value
-            End Set
-        End Property
+        Public Property IsInputFromActionPane As Boolean
 
         ''' <summary>The object type (folders or files) of the selected permission report.</summary>
         Public Property ObjectType() As NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum
@@ -212,14 +205,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
         End Property
 
         ''' <summary>True while a saved (scheduled) task is edited rather than a new one made.</summary>
-        Public Property blnIsEditTask() As Boolean
-            Get
-                Return _isDirty
-            End Get
-            Set(ByVal value As Boolean)
-                _isDirty = value
-            End Set
-        End Property
+        Public Property blnIsEditTask As Boolean
 
         Public Property IsInputFromProgram As Object
         Public Property SelectedDC As Dictionary(Of String, String)

@@ -87,9 +87,9 @@ Partial Public Class frmManagerPowerSearchWizard
                     If lsvGen.InvokeRequired Then
                         gridTarget = lsvGen
                         strRowName = strItemName
-                        ' The grid and the name are copied into locals and handed to
-                        ' AddSharedFolderGridRow, which adds the row on the thread that owns the grid.
-                        lsvGen.Invoke(New Action(Of System.Windows.Forms.DataGridView, String, Boolean, String)(AddressOf AddSharedFolderGridRow), gridTarget, strRowName, bTraverseFolder, strItemDomain)
+                        ' This routine runs again on the thread that owns the grid, where it adds the row
+                        ' (the folder is already in strItemTag: that second Add fails and is passed over).
+                        lsvGen.Invoke(New SharedFolderRowAdder(AddressOf AddSharedFolderRow), gridTarget, strRowName, strItemTag, strItemDomain)
                     Else
                         iR = lsvGen.Rows.Add()
                         lsvGen.Rows(iR).Cells(0).Value = strItemName
@@ -112,25 +112,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
     End Sub
 
-    ''' <summary>
-    ''' Adds one shared folder row to the grid; run on the grid's own thread through Invoke.
-    ''' </summary>
-    Private Sub AddSharedFolderGridRow(ByVal gridTarget As System.Windows.Forms.DataGridView, ByVal strRowName As String, ByVal bTraverseFolder As Boolean, ByVal strItemDomain As String)
-        Dim iR As Integer
-        iR = gridTarget.Rows.Add()
-        gridTarget.Rows(iR).Cells(0).Value = strRowName
-        gridTarget.Rows(iR).Cells(1).Value = bTraverseFolder
-        gridTarget.Rows(iR).Cells(2).Value = "All"
-        gridTarget.Rows(iR).Cells(3).Value = "Edit..."
-        gridTarget.Rows(iR).Cells(4).Value = "Remove"
-        ' Modify text style for "Edit..." and "Remove"
-        gridTarget.Rows(iR).Cells(3).Style.ForeColor = System.Drawing.Color.Blue
-        gridTarget.Rows(iR).Cells(3).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
-        gridTarget.Rows(iR).Cells(4).Style.ForeColor = System.Drawing.Color.Blue
-        gridTarget.Rows(iR).Cells(4).Style.Font = New Font("Tahoma", 9, FontStyle.Underline)
-
-        gridTarget.Rows(iR).Tag = strItemDomain
-    End Sub
+    Private Delegate Sub SharedFolderRowAdder(ByRef lsvGen As System.Windows.Forms.DataGridView, ByRef strItemName As String, ByRef strItemTag As Collection, ByVal strItemDomain As String)
 
     Private Sub EnableCancelIfRows()
         If SummaryGrid.Rows.Count > 1 Then
