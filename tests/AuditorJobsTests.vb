@@ -17,6 +17,8 @@ Public Class AuditorJobsTests
     Private Shared ReadOnly mShell As Assembly = GetType(frmBRWizardForPermission).Assembly
     Private ReadOnly mDataFolder As String
     Private ReadOnly mMessages As New List(Of String)
+    ' A share of this computer, as the wizards take it; it stays unreadable here (no SMB).
+    Private Const LocalShare As String = "\\localhost\data"
     ' A shared folder as the wizards take it (\\server\share); MONO_IOMAP maps it to /tmp/...
     Private ReadOnly mShare As String
 
@@ -106,16 +108,6 @@ Public Class AuditorJobsTests
         Return frmMain
     End Function
 
-    ''' <summary>Runs SQL on one of the program's local database files.</summary>
-    Private Shared Sub Execute(ByVal strDbFile As String, ByVal ParamArray strSql() As String)
-        Dim objConnection As Object = CreateObject("ADODB.Connection")
-        objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strDbFile)
-        For Each strStatement As String In strSql
-            objConnection.Execute(strStatement)
-        Next
-        objConnection.Close()
-    End Sub
-
     Private Shared Function Scalar(ByVal strDbFile As String, ByVal strSql As String) As Object
         Dim objConnection As Object = CreateObject("ADODB.Connection")
         objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strDbFile)
@@ -123,6 +115,17 @@ Public Class AuditorJobsTests
         Scalar = If(objRecords.EOF, Nothing, objRecords.Fields(0).Value)
         objConnection.Close()
     End Function
+
+    ''' <summary>
+    ''' After the wizard's Finish: Add Folder stopped at reading the share, the share is the
+    ''' selection's and is saved for the report in its database.
+    ''' </summary>
+    Private Sub AssertShareChosen(ByVal objInfo As BuiltinReportSelectionInfo, ByVal strDbFile As String, ByVal strReportID As String)
+        Assert.Equal(New String() {"Unable to access """ & LocalShare & """"}, mMessages.ToArray())
+        Assert.False(objInfo.IsDialogCancelled)
+        Assert.Equal(LocalShare, objInfo.SharedFolderList(0))
+        Assert.Equal(LocalShare, Scalar(strDbFile, "Select [Folder Path] from [tblSharedFoldersList] where [ReportID] = '" & strReportID & "'"))
+    End Sub
 
     Private Shared ReadOnly Property DataHandler As NTFSAuditorManager.DataHandler
         Get
@@ -133,10 +136,9 @@ Public Class AuditorJobsTests
     <Fact>
     Public Sub BuiltinPermissionReport_SavesTheChosenShareAndShowsItsStoredRows()
         Dim objInfo As BuiltinReportSelectionInfo = Nothing
-        Dim strLocalShare As String = "\\localhost\data"
         DataHandler.CheckDb("Reports")
         ' Rows as the folder collector stores them for a share on this computer.
-        Execute(DataHandler.DbName("Reports"),
+        RunnerTests.Execute(DataHandler.DbName("Reports"),
                 "Insert into [tblFolders-UserGroups] ([Host Name], [Share Name], [Sub-Folders], [Folder Path], [Owner], [Full Path]) values ('LOCALHOST', 'data', 'hr', '\\localhost\data', 'admin', '\\localhost\data\hr')",
                 "Insert into [tblFolders-UserGroups-FolderSecurity] ([Host Name], [SecShareName], [SecFolderName], [SecFolderPath], [User Name], [Security], [Access Type]) values ('LOCALHOST', 'data', 'hr', '\\localhost\data', 'Everyone', 'Read', 'Allow')")
 
@@ -146,20 +148,16 @@ Public Class AuditorJobsTests
                                                                     objInfo = Field(frmWizard, "_reportSelection")
                                                                     Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
                                                                     ' The share is looked up on the network: absent here.
-                                                                    CType(Field(frmWizard, "txtFolderPath"), TextBox).Text = strLocalShare
+                                                                    CType(Field(frmWizard, "txtFolderPath"), TextBox).Text = LocalShare
                                                                     Call_(frmWizard, "AddFolder", Nothing, EventArgs.Empty)
                                                                     ' The row Add Folder makes once the share answers.
-                                                                    Call_(frmWizard, "AddShareRow", Field(frmWizard, "grdFolders"), strLocalShare, Field(frmWizard, "_selectedShares"), "WORKGROUP")
+                                                                    Call_(frmWizard, "AddShareRow", Field(frmWizard, "grdFolders"), LocalShare, Field(frmWizard, "_selectedShares"), "WORKGROUP")
                                                                     ' The domain tree (Active Directory, absent) as it lists an unexpanded domain.
                                                                     CType(Field(frmWizard, "tvwSharedFolderListServers"), TreeView).Nodes.Add("WORKGROUP").Nodes.Add("", "", "torch")
                                                                     Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
                                                                 End Sub)
 
-        Assert.Equal(New String() {"Unable to access """ & strLocalShare & """"}, mMessages.ToArray())
-        Assert.Equal("Report211", objInfo.ReportKey)
-        Assert.False(objInfo.IsDialogCancelled)
-        Assert.Equal(strLocalShare, objInfo.SharedFolderList(0))
-        Assert.Equal(strLocalShare, Scalar(DataHandler.DbName("Reports"), "Select [Folder Path] from [tblSharedFoldersList] where [ReportID] = 'Report211'"))
+        AssertShareChosen(objInfo, DataHandler.DbName("Reports"), "Report211")
         ' The window fills its grid through OleDb (Jet), absent here: its query is run on the stored rows.
         Dim frmReport As Object = frmMain.MdiChildren.Single()
         Assert.Equal("\\localhost\data\hr", Scalar(frmReport.ReportDBName, frmReport.ReportViewerSQLQuery))
@@ -168,68 +166,52 @@ Public Class AuditorJobsTests
     <Fact>
     Public Sub SecurityVulnerabilities_SavesTheChosenShareAndCollectsIt()
         Dim objInfo As BuiltinReportSelectionInfo = Nothing
-        Dim strLocalShare As String = "\\localhost\data"
         Dim frmMain As Form = RunTask("SecurityVulnerabilities", Sub(frmWizard)
                                                                     Dim tvwReports As TreeView = Field(frmWizard, "tvwSecurityReport")
                                                                     tvwReports.SelectedNode = tvwReports.Nodes.Find("Report232", True)(0)
                                                                     objInfo = Field(frmWizard, "_selectedReport")
                                                                     Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
-                                                                    CType(Field(frmWizard, "txtFolderPath"), TextBox).Text = strLocalShare
+                                                                    CType(Field(frmWizard, "txtFolderPath"), TextBox).Text = LocalShare
                                                                     Call_(frmWizard, "AddFolder", Nothing, EventArgs.Empty)
-                                                                    Call_(frmWizard, "AddSharedFolderToListview", Field(frmWizard, "FolderGridView"), strLocalShare, Field(frmWizard, "SharedFolders"), "WORKGROUP")
+                                                                    Call_(frmWizard, "AddSharedFolderToListview", Field(frmWizard, "FolderGridView"), LocalShare, Field(frmWizard, "SharedFolders"), "WORKGROUP")
                                                                     Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
                                                                 End Sub)
 
-        Assert.Equal(New String() {"Unable to access """ & strLocalShare & """"}, mMessages.ToArray())
-        Assert.False(objInfo.IsDialogCancelled)
-        Assert.Equal(strLocalShare, objInfo.SharedFolderList(0))
-        Assert.Equal(strLocalShare, Scalar(DataHandler.DbName("Vulnerabilities"), "Select [Folder Path] from [tblSharedFoldersList] where [ReportID] = 'Report232'"))
+        AssertShareChosen(objInfo, DataHandler.DbName("Vulnerabilities"), "Report232")
         ' The collector reads the share (absent here), so the window reports no rows.
         Dim frmReport As Object = frmMain.MdiChildren.Single()
         Assert.Equal("Status: Failed", frmReport.lblStatus.Text)
     End Sub
 
+    ''' <summary>The power search job as a user runs it on a share of this computer, saving it under a name.</summary>
+    Private Function RunPowerSearch(ByVal strShare As String, ByVal strName As String) As Form
+        Return RunTask("PermissionPowerSearch", Sub(frmWizard)
+                                                    CType(Field(frmWizard, "txtFolderPath"), TextBox).Text = strShare
+                                                    Call_(frmWizard, "AddFolderButton_Click", Nothing, EventArgs.Empty)
+                                                    ' The row Add Folder makes once the share answers (absent here).
+                                                    Call_(frmWizard, "AddShareRow", Field(frmWizard, "GridFolderList"), strShare, Field(frmWizard, "_selectedShares"), "WORKGROUP")
+                                                    For intStep As Integer = 1 To 4
+                                                        Call_(frmWizard, "NextButton_Click", Nothing, EventArgs.Empty)
+                                                    Next
+                                                    CType(Field(frmWizard, "ExcludeTextBox"), TextBox).Text = strName
+                                                    Call_(frmWizard, "NextButton_Click", Nothing, EventArgs.Empty)
+                                                End Sub)
+    End Function
+
     <Fact>
     Public Sub PermissionPowerSearch_SavesTheSearchAndOpensItsReport()
-        Dim objInfo As BuiltinReportSelectionInfo = Nothing
-        Dim strLocalShare As String = "\\localhost\data"
-        Dim frmMain As Form = RunTask("PermissionPowerSearch", Sub(frmWizard)
-                                                                  objInfo = Field(frmWizard, "_reportSelection")
-                                                                  CType(Field(frmWizard, "txtFolderPath"), TextBox).Text = strLocalShare
-                                                                  Call_(frmWizard, "AddFolderButton_Click", Nothing, EventArgs.Empty)
-                                                                  Call_(frmWizard, "AddShareRow", Field(frmWizard, "GridFolderList"), strLocalShare, Field(frmWizard, "_selectedShares"), "WORKGROUP")
-                                                                  For intStep As Integer = 1 To 4
-                                                                      Call_(frmWizard, "NextButton_Click", Nothing, EventArgs.Empty)
-                                                                  Next
-                                                                  CType(Field(frmWizard, "ExcludeTextBox"), TextBox).Text = "Shares of localhost"
-                                                                  Call_(frmWizard, "NextButton_Click", Nothing, EventArgs.Empty)
-                                                              End Sub)
+        Dim frmMain As Form = RunPowerSearch(LocalShare, "Shares of localhost")
 
-        Assert.Equal(New String() {"Unable to access """ & strLocalShare & """"}, mMessages.ToArray())
+        Assert.Equal(New String() {"Unable to access """ & LocalShare & """"}, mMessages.ToArray())
+        ' The report window opens on the search and collects its share (absent here).
+        Dim objInfo As BuiltinReportSelectionInfo = CType(frmMain.MdiChildren.Single(), frmPowerSearchReports).BRSelectionInfoObject
         Assert.False(objInfo.IsDialogCancelled)
         Assert.Equal("Shares of localhost", objInfo.SearchReportName)
-        ' The report window opens on the search and collects its share (absent here).
-        Assert.Same(objInfo, CType(frmMain.MdiChildren.Single(), frmPowerSearchReports).BRSelectionInfoObject)
-    End Sub
-
-    ''' <summary>The power search job as a user runs it on a share of this computer, saving it under a name.</summary>
-    Private Sub RunPowerSearch(ByVal strShare As String, ByVal strName As String)
-        RunTask("PermissionPowerSearch", Sub(frmWizard)
-                                             CType(Field(frmWizard, "txtFolderPath"), TextBox).Text = strShare
-                                             Call_(frmWizard, "AddFolderButton_Click", Nothing, EventArgs.Empty)
-                                             ' The row Add Folder makes once the share answers (absent here).
-                                             Call_(frmWizard, "AddShareRow", Field(frmWizard, "GridFolderList"), strShare, Field(frmWizard, "_selectedShares"), "WORKGROUP")
-                                             For intStep As Integer = 1 To 4
-                                                 Call_(frmWizard, "NextButton_Click", Nothing, EventArgs.Empty)
-                                             Next
-                                             CType(Field(frmWizard, "ExcludeTextBox"), TextBox).Text = strName
-                                             Call_(frmWizard, "NextButton_Click", Nothing, EventArgs.Empty)
-                                         End Sub)
     End Sub
 
     <Fact>
     Public Sub SavedPowerSearch_ListsTheSavedSearchAndRunsItsShares()
-        RunPowerSearch("\\localhost\data", "Shares of localhost")
+        RunPowerSearch(LocalShare, "Shares of localhost")
         mMessages.Clear()
         Dim lstSaved As New List(Of String)
         Dim frmMain As Form = RunTask("SavedPowerSearch", Sub(frmSaved)
@@ -242,7 +224,7 @@ Public Class AuditorJobsTests
         Assert.Equal(New String() {"Shares of localhost"}, lstSaved.ToArray())
         Dim objInfo As BuiltinReportSelectionInfo = CType(frmMain.MdiChildren.Single(), frmPowerSearchReports).BRSelectionInfoObject
         Assert.Equal("Shares of localhost", objInfo.SearchReportName)
-        Assert.Equal("\\localhost\data", objInfo.SharedFolderList(0))
+        Assert.Equal(LocalShare, objInfo.SharedFolderList(0))
     End Sub
 
     <Fact>

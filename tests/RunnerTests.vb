@@ -42,7 +42,7 @@ Partial Public Class RunnerTests
         Assert.True(objProcess.WaitForExit(180000), strExe & " did not finish")
     End Sub
 
-    Private Shared Sub Execute(ByVal strDatabase As String, ByVal ParamArray strStatements() As String)
+    Friend Shared Sub Execute(ByVal strDatabase As String, ByVal ParamArray strStatements() As String)
         Dim objConnection As Object = CreateObject("ADODB.Connection")
         objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strDatabase)
         For Each strStatement As String In strStatements
