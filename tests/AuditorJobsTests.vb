@@ -211,7 +211,7 @@ Public Class AuditorJobsTests
 
     <Fact>
     Public Sub SavedPowerSearch_ListsTheSavedSearchAndRunsItsShares()
-        RunPowerSearch(LocalShare, "Shares of localhost")
+        RunPowerSearch(LocalShare, "Shares of localhost").MdiChildren.Single().Dispose()
         mMessages.Clear()
         Dim lstSaved As New List(Of String)
         Dim frmMain As Form = RunTask("SavedPowerSearch", Sub(frmSaved)
@@ -267,6 +267,21 @@ Public Class AuditorJobsTests
                                               Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
                                           End Sub)
         Assert.Equal(New String() {"Select at least one user/group account."}, mMessages.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub BuiltinResourcesReport_WithNoServerAsksForOne()
+        Dim objInfo As BuiltinReportSelectionInfo = Nothing
+        RunTask("BuiltinResourcesReport", Sub(frmWizard)
+                                             Dim tvwReports As TreeView = Field(frmWizard, "tvwBuiltinReports")
+                                             tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes(0)
+                                             objInfo = Field(frmWizard, "_reportSelection")
+                                             Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                             Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                         End Sub)
+        Assert.Equal("Shares and Resources", objInfo.ReportCategory)
+        Assert.Equal(New String() {"Please configure atleast one server"}, mMessages.ToArray())
+        Assert.True(objInfo.IsDialogCancelled)
     End Sub
 
 End Class
