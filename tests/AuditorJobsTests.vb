@@ -236,8 +236,7 @@ Public Class AuditorJobsTests
     End Sub
 
     <Fact>
-    Public Sub Compare_WithNoOptionChosenAsksForOne()
-        Dim blnCancelled As Boolean
+    Public Sub Compare_AsksForAnOptionAndTwoSharesAndStopsAtReadingThem()
         RunTask("Compare", Sub(frmWizard)
                                Call_(frmWizard, "cmdCancel_Click", Nothing, EventArgs.Empty)
                                CType(Field(frmWizard, "CompareSharesRadio"), RadioButton).Checked = True
@@ -245,9 +244,12 @@ Public Class AuditorJobsTests
                                CType(Field(frmWizard, "txtBase"), TextBox).Text = "\\localhost\data"
                                CType(Field(frmWizard, "CompareTextBox"), TextBox).Text = "\\localhost\data"
                                Call_(frmWizard, "cmdCancel_Click", Nothing, EventArgs.Empty)
+                               ' Two shares of this computer: the first is read (absent here).
+                               CType(Field(frmWizard, "CompareTextBox"), TextBox).Text = "\\localhost\other"
+                               Call_(frmWizard, "cmdCancel_Click", Nothing, EventArgs.Empty)
                                Call_(frmWizard, "OnCloseClick", Nothing, EventArgs.Empty)
                            End Sub)
-        Assert.Equal(New String() {"Select at least one compare ACLs option", "Specify two different shared folders"}, mMessages.ToArray())
+        Assert.Equal(New String() {"Select at least one compare ACLs option", "Specify two different shared folders", "Unable to access """ & LocalShare & """"}, mMessages.ToArray())
     End Sub
 
     <Fact>
