@@ -55,41 +55,47 @@ Public Class AuditorJobsTests
     End Function
 
     ''' <summary>
-    ''' Runs one ribbon task on a new main window. The first form the job shows is handed to
-    ''' drive (inside its modal loop); message boxes it raises meanwhile are noted and closed.
-    ''' The main window is handed back.
+    ''' Runs act while message boxes (noted), and the forms that isKept does not keep, are closed
+    ''' from inside their modal loops; a progress dialog is activated so its collector runs (Xvfb
+    ''' has no window manager to activate it). Mono does not tick a timer again while its own
+    ''' tick runs, so this timer is apart from the one that drives a wizard.
+    ''' </summary>
+    Private Sub CloseDialogsWhile(ByVal isKept As Func(Of Form, Boolean), ByVal act As Action)
+        Dim lstActivated As New List(Of Form)
+        Dim tmrClose As New Timer With {.Interval = 300}
+        AddHandler tmrClose.Tick, Sub()
+                                      For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                          If Not frmOpen.Visible OrElse frmOpen.MdiParent IsNot Nothing Then Continue For
+                                          If frmOpen.GetType().Name = "ProgressDialog" Then
+                                              If Not lstActivated.Contains(frmOpen) Then
+                                                  lstActivated.Add(frmOpen)
+                                                  Call_(frmOpen, "frmProgressDialog_Activated", frmOpen, EventArgs.Empty)
+                                              End If
+                                          ElseIf frmOpen.GetType().Name = "MessageBoxForm" Then
+                                              mMessages.Add(CStr(frmOpen.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(frmOpen)))
+                                              frmOpen.Visible = False
+                                          ElseIf Not isKept(frmOpen) Then
+                                              mMessages.Add(frmOpen.GetType().Name)
+                                              frmOpen.Visible = False
+                                          End If
+                                      Next
+                                  End Sub
+        tmrClose.Start()
+        act()
+        tmrClose.Stop()
+    End Sub
+
+    ''' <summary>
+    ''' Runs one ribbon task in the program's main window. The first form the job shows is handed
+    ''' to drive (inside its modal loop). The main window is handed back.
     ''' </summary>
     Private Function RunTask(ByVal strTask As String, ByVal drive As Action(Of Form)) As Form
         ' The program's one main window (My.Forms.MainForm), which the report windows name.
         Dim objForms As Object = mShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
         Dim frmMain As Form = objForms.GetType().GetProperty("MainForm").GetValue(objForms)
         Dim frmDriven As Form = Nothing
-        Dim lstActivated As New List(Of Form)
         frmMain.Show()
-        ' Two timers: Mono does not tick a timer again while its own tick runs, and the driven
-        ' steps may raise message boxes.
         Dim tmrDrive As New Timer With {.Interval = 300}
-        Dim tmrClose As New Timer With {.Interval = 300}
-        AddHandler tmrClose.Tick, Sub()
-                                      For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                          If frmOpen Is frmMain OrElse frmOpen Is frmDriven OrElse Not frmOpen.Visible OrElse frmOpen.MdiParent IsNot Nothing Then Continue For
-                                          ' The progress dialog runs its collector once activated: Xvfb has no window manager to activate it.
-                                          If frmOpen.GetType().Name = "ProgressDialog" Then
-                                              If lstActivated.Contains(frmOpen) Then Continue For
-                                              lstActivated.Add(frmOpen)
-                                              Call_(frmOpen, "frmProgressDialog_Activated", frmOpen, EventArgs.Empty)
-                                              Continue For
-                                          End If
-                                          If frmOpen.GetType().Namespace = "System.Windows.Forms" Then
-                                              mMessages.Add(CStr(frmOpen.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)?.GetValue(frmOpen)))
-                                          ElseIf frmDriven IsNot Nothing Then
-                                              mMessages.Add(frmOpen.GetType().Name)
-                                          Else
-                                              Continue For
-                                          End If
-                                          frmOpen.Visible = False
-                                      Next
-                                  End Sub
         AddHandler tmrDrive.Tick, Sub()
                                       For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
                                           If frmOpen Is frmMain OrElse Not frmOpen.Visible OrElse frmOpen.MdiParent IsNot Nothing OrElse frmOpen.GetType().Namespace = "System.Windows.Forms" Then Continue For
@@ -101,10 +107,8 @@ Public Class AuditorJobsTests
                                       Next
                                   End Sub
         tmrDrive.Start()
-        tmrClose.Start()
-        CObj(frmMain).RunRibbonTask(strTask)
+        CloseDialogsWhile(Function(f) f Is frmMain OrElse frmDriven Is Nothing OrElse f Is frmDriven, Sub() CObj(frmMain).RunRibbonTask(strTask))
         tmrDrive.Stop()
-        tmrClose.Stop()
         Return frmMain
     End Function
 
@@ -253,10 +257,24 @@ Public Class AuditorJobsTests
     End Sub
 
     <Fact>
-    Public Sub SecurityViewer_OpensInTheMainWindow()
+    Public Sub SecurityViewer_AsksForAServerAndStopsAtBindingToIt()
         Dim frmMain As Form = RunTask("SecurityViewer", Sub(frmAny)
                                                         End Sub)
-        Assert.Equal("Security Viewer", frmMain.MdiChildren.Single().Text)
+        Dim frmViewer As Form = frmMain.MdiChildren.Single()
+        Assert.Equal("Security Viewer", frmViewer.Text)
+        CloseDialogsWhile(Function(f) f Is frmMain,
+                          Sub()
+                              Call_(frmViewer, "OnConnectClick", Nothing, EventArgs.Empty)
+                              CType(Field(frmViewer, "SearchTextBox"), TextBox).Text = "localhost"
+                              CType(Field(frmViewer, "EnableCheckBox"), CheckBox).Checked = True
+                              Call_(frmViewer, "OnConnectClick", Nothing, EventArgs.Empty)
+                          End Sub)
+        ' The second try shows the status updater's window and stops at binding to the server
+        ' (NetAPI, absent here).
+        Assert.Equal(New String() {"Enter a server name.", "Form"}, mMessages.Take(2).ToArray())
+        Assert.StartsWith("Unable to determine domain name to which the computer belongs.", mMessages.Last())
+        ' No server was connected, so none is listed under the configured servers.
+        Assert.Equal("Click here to add servers", CType(Field(frmViewer, "FolderTree"), TreeView).Nodes(0).Nodes.Cast(Of TreeNode).Single().Text)
     End Sub
 
     <Fact>
