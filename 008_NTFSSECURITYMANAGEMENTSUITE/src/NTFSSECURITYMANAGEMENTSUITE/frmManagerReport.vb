@@ -428,6 +428,9 @@ Public Class frmManagerReport
             ' Same repaint lock as the search-report branch. It is released by the same
             ' LockWindowUpdate(0) at the end.
             ReportHelpers.LockWindowUpdate(Me.Handle.ToInt32)
+            ' The collectors work on the data handler's grid and resource: this window's, as the
+            ' other report windows bind it.
+            Call SetDataHandler(Me, "Reports")
             objReports.EnumMode = ADConnectionManager.EnumerationMode
             ' When both counters are zero, no Collect runs, but the grid is still filled from
             ' objReports.Query below.
@@ -460,6 +463,9 @@ Public Class frmManagerReport
                     objReports.Collect(mBRSelectionInfoObject.ReportKey, Me.Handle.ToInt32, blnRefresh, , mBRSelectionInfoObject.ServerList, mBRSelectionInfoObject.GroupsList)
 
                 End If
+            ElseIf mBRSelectionInfoObject.IspermissionReport Then
+                ' A built-in permission report collects the shared folders its wizard chose.
+                objReports.Collect(mBRSelectionInfoObject.ReportKey, objProcessingDlg.GetCancelDialogHWND, blnRefresh, , , , mBRSelectionInfoObject.SharedFolderList)
             End If
             If ADConnectionManager.BackEndDatabase = 0 Then
 
