@@ -1,0 +1,307 @@
+Option Strict Off
+
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports NTFSSecurityManagementSuiteCommon
+Imports NTFSSECURITYMANAGEMENTSUITE
+Imports Xunit
+
+' 008, the auditor jobs of the main program: each opened through the main window's dispatcher
+' (RunRibbonTask) and driven in code as a user would, in a temporary data folder. Domains, shares
+' and ACLs are absent here: a wizard is followed to where it reads them; the report windows show
+' rows stored in the local database, put there as the collectors write them.
+Public Class AuditorJobsTests
+    Implements IDisposable
+
+    Private Shared ReadOnly mShell As Assembly = GetType(frmBRWizardForPermission).Assembly
+    Private ReadOnly mDataFolder As String
+    Private ReadOnly mMessages As New List(Of String)
+    ' A share of this computer, as the wizards take it; it stays unreadable here (no SMB).
+    Private Const LocalShare As String = "\\localhost\data"
+    ' A shared folder as the wizards take it (\\server\share); MONO_IOMAP maps it to /tmp/...
+    Private ReadOnly mShare As String
+
+    Public Sub New()
+        Dim strRoot As String = Path.Combine(Path.GetTempPath(), "AuditorJobsTests-" & Guid.NewGuid().ToString("N"))
+        mDataFolder = Path.Combine(strRoot, "Pelvera NTFS Security Management Suite")
+        Directory.CreateDirectory(Path.Combine(mDataFolder, "Settings"))
+        Directory.CreateDirectory(Path.Combine(strRoot, "Share"))
+        mShare = "\\" & strRoot.Trim("/"c).Replace("/", "\") & "\Share"
+        mGlob.CommonAppDataPath = strRoot
+        mGlob.CommonApplicationPath = Nothing
+        ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = mDataFolder
+        ProductConfiguration.ConfigurationManager.Serialize()
+        ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
+        mShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        mShell.GetType("NtfsSecurityReports.StartupModule").GetMethod("Initialize").Invoke(Nothing, Nothing)
+        mShell.GetType("NtfsSecurityReports.StartupModule").GetMethod("CheckMDAC").Invoke(Nothing, Nothing)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
+            frmOpen.Dispose()
+        Next
+    End Sub
+
+    Private Shared Function Call_(ByVal objTarget As Object, ByVal strMethod As String, ByVal ParamArray objArgs() As Object) As Object
+        Return objTarget.GetType().GetMethod(strMethod, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).Invoke(objTarget, objArgs)
+    End Function
+
+    Private Shared Function Field(ByVal objTarget As Object, ByVal strName As String) As Object
+        Dim objField As FieldInfo = objTarget.GetType().GetField(strName, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic)
+        If objField Is Nothing Then Return objTarget.GetType().GetProperty(strName, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).GetValue(objTarget)
+        Return objField.GetValue(objTarget)
+    End Function
+
+    ''' <summary>
+    ''' Runs act while message boxes (noted), and the forms that isKept does not keep, are closed
+    ''' from inside their modal loops; a progress dialog is activated so its collector runs (Xvfb
+    ''' has no window manager to activate it). Mono does not tick a timer again while its own
+    ''' tick runs, so this timer is apart from the one that drives a wizard.
+    ''' </summary>
+    Private Sub CloseDialogsWhile(ByVal isKept As Func(Of Form, Boolean), ByVal act As Action)
+        Dim lstActivated As New List(Of Form)
+        Dim tmrClose As New Timer With {.Interval = 300}
+        AddHandler tmrClose.Tick, Sub()
+                                      For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                          If Not frmOpen.Visible OrElse frmOpen.MdiParent IsNot Nothing Then Continue For
+                                          If frmOpen.GetType().Name = "ProgressDialog" Then
+                                              If Not lstActivated.Contains(frmOpen) Then
+                                                  lstActivated.Add(frmOpen)
+                                                  Call_(frmOpen, "frmProgressDialog_Activated", frmOpen, EventArgs.Empty)
+                                              End If
+                                          ElseIf frmOpen.GetType().Name = "MessageBoxForm" Then
+                                              mMessages.Add(CStr(frmOpen.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(frmOpen)))
+                                              frmOpen.Visible = False
+                                          ElseIf Not isKept(frmOpen) Then
+                                              mMessages.Add(frmOpen.GetType().Name)
+                                              frmOpen.Visible = False
+                                          End If
+                                      Next
+                                  End Sub
+        tmrClose.Start()
+        act()
+        tmrClose.Stop()
+    End Sub
+
+    ''' <summary>
+    ''' Runs one ribbon task in the program's main window. The first form the job shows is handed
+    ''' to drive (inside its modal loop). The main window is handed back.
+    ''' </summary>
+    Private Function RunTask(ByVal strTask As String, ByVal drive As Action(Of Form)) As Form
+        ' The program's one main window (My.Forms.MainForm), which the report windows name.
+        Dim objForms As Object = mShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        Dim frmMain As Form = objForms.GetType().GetProperty("MainForm").GetValue(objForms)
+        Dim frmDriven As Form = Nothing
+        frmMain.Show()
+        Dim tmrDrive As New Timer With {.Interval = 300}
+        AddHandler tmrDrive.Tick, Sub()
+                                      For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                          If frmOpen Is frmMain OrElse Not frmOpen.Visible OrElse frmOpen.MdiParent IsNot Nothing OrElse frmOpen.GetType().Namespace = "System.Windows.Forms" Then Continue For
+                                          tmrDrive.Stop()
+                                          frmDriven = frmOpen
+                                          drive(frmOpen)
+                                          frmOpen.Visible = False
+                                          Exit For
+                                      Next
+                                  End Sub
+        tmrDrive.Start()
+        CloseDialogsWhile(Function(f) f Is frmMain OrElse frmDriven Is Nothing OrElse f Is frmDriven, Sub() CObj(frmMain).RunRibbonTask(strTask))
+        tmrDrive.Stop()
+        Return frmMain
+    End Function
+
+    Private Shared Function Scalar(ByVal strDbFile As String, ByVal strSql As String) As Object
+        Dim objConnection As Object = CreateObject("ADODB.Connection")
+        objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strDbFile)
+        Dim objRecords As Object = objConnection.Execute(strSql)
+        Scalar = If(objRecords.EOF, Nothing, objRecords.Fields(0).Value)
+        objConnection.Close()
+    End Function
+
+    ''' <summary>
+    ''' After the wizard's Finish: Add Folder stopped at reading the share, the share is the
+    ''' selection's and is saved for the report in its database.
+    ''' </summary>
+    Private Sub AssertShareChosen(ByVal objInfo As BuiltinReportSelectionInfo, ByVal strDbFile As String, ByVal strReportID As String)
+        Assert.Equal(New String() {"Unable to access """ & LocalShare & """"}, mMessages.ToArray())
+        Assert.False(objInfo.IsDialogCancelled)
+        Assert.Equal(LocalShare, objInfo.SharedFolderList(0))
+        Assert.Equal(LocalShare, Scalar(strDbFile, "Select [Folder Path] from [tblSharedFoldersList] where [ReportID] = '" & strReportID & "'"))
+    End Sub
+
+    Private Shared ReadOnly Property DataHandler As NTFSAuditorManager.DataHandler
+        Get
+            Return mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler").GetValue(Nothing)
+        End Get
+    End Property
+
+    <Fact>
+    Public Sub BuiltinPermissionReport_SavesTheChosenShareAndShowsItsStoredRows()
+        Dim objInfo As BuiltinReportSelectionInfo = Nothing
+        DataHandler.CheckDb("Reports")
+        ' Rows as the folder collector stores them for a share on this computer.
+        RunnerTests.Execute(DataHandler.DbName("Reports"),
+                "Insert into [tblFolders-UserGroups] ([Host Name], [Share Name], [Sub-Folders], [Folder Path], [Owner], [Full Path]) values ('LOCALHOST', 'data', 'hr', '\\localhost\data', 'admin', '\\localhost\data\hr')",
+                "Insert into [tblFolders-UserGroups-FolderSecurity] ([Host Name], [SecShareName], [SecFolderName], [SecFolderPath], [User Name], [Security], [Access Type]) values ('LOCALHOST', 'data', 'hr', '\\localhost\data', 'Everyone', 'Read', 'Allow')")
+
+        Dim frmMain As Form = RunTask("BuitinPermissionsReport", Sub(frmWizard)
+                                                                    Dim tvwReports As TreeView = Field(frmWizard, "tvwBuiltinReport")
+                                                                    tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes.Find("Report211", False)(0)
+                                                                    objInfo = Field(frmWizard, "_reportSelection")
+                                                                    Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                                                    ' The share is looked up on the network: absent here.
+                                                                    CType(Field(frmWizard, "txtFolderPath"), TextBox).Text = LocalShare
+                                                                    Call_(frmWizard, "AddFolder", Nothing, EventArgs.Empty)
+                                                                    ' The row Add Folder makes once the share answers.
+                                                                    Call_(frmWizard, "AddShareRow", Field(frmWizard, "grdFolders"), LocalShare, Field(frmWizard, "_selectedShares"), "WORKGROUP")
+                                                                    ' The domain tree (Active Directory, absent) as it lists an unexpanded domain.
+                                                                    CType(Field(frmWizard, "tvwSharedFolderListServers"), TreeView).Nodes.Add("WORKGROUP").Nodes.Add("", "", "torch")
+                                                                    Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                                                End Sub)
+
+        AssertShareChosen(objInfo, DataHandler.DbName("Reports"), "Report211")
+        ' The window fills its grid through OleDb (Jet), absent here: its query is run on the stored rows.
+        Dim frmReport As Object = frmMain.MdiChildren.Single()
+        Assert.Equal("\\localhost\data\hr", Scalar(frmReport.ReportDBName, frmReport.ReportViewerSQLQuery))
+    End Sub
+
+    <Fact>
+    Public Sub SecurityVulnerabilities_SavesTheChosenShareAndCollectsIt()
+        Dim objInfo As BuiltinReportSelectionInfo = Nothing
+        Dim frmMain As Form = RunTask("SecurityVulnerabilities", Sub(frmWizard)
+                                                                    Dim tvwReports As TreeView = Field(frmWizard, "tvwSecurityReport")
+                                                                    tvwReports.SelectedNode = tvwReports.Nodes.Find("Report232", True)(0)
+                                                                    objInfo = Field(frmWizard, "_selectedReport")
+                                                                    Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                                                    CType(Field(frmWizard, "txtFolderPath"), TextBox).Text = LocalShare
+                                                                    Call_(frmWizard, "AddFolder", Nothing, EventArgs.Empty)
+                                                                    Call_(frmWizard, "AddSharedFolderToListview", Field(frmWizard, "FolderGridView"), LocalShare, Field(frmWizard, "SharedFolders"), "WORKGROUP")
+                                                                    Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                                                End Sub)
+
+        AssertShareChosen(objInfo, DataHandler.DbName("Vulnerabilities"), "Report232")
+        ' The collector reads the share (absent here), so the window reports no rows.
+        Dim frmReport As Object = frmMain.MdiChildren.Single()
+        Assert.Equal("Status: Failed", frmReport.lblStatus.Text)
+    End Sub
+
+    ''' <summary>The power search job as a user runs it on a share of this computer, saving it under a name.</summary>
+    Private Function RunPowerSearch(ByVal strShare As String, ByVal strName As String) As Form
+        Return RunTask("PermissionPowerSearch", Sub(frmWizard)
+                                                    CType(Field(frmWizard, "txtFolderPath"), TextBox).Text = strShare
+                                                    Call_(frmWizard, "AddFolderButton_Click", Nothing, EventArgs.Empty)
+                                                    ' The row Add Folder makes once the share answers (absent here).
+                                                    Call_(frmWizard, "AddShareRow", Field(frmWizard, "GridFolderList"), strShare, Field(frmWizard, "_selectedShares"), "WORKGROUP")
+                                                    For intStep As Integer = 1 To 4
+                                                        Call_(frmWizard, "NextButton_Click", Nothing, EventArgs.Empty)
+                                                    Next
+                                                    CType(Field(frmWizard, "ExcludeTextBox"), TextBox).Text = strName
+                                                    Call_(frmWizard, "NextButton_Click", Nothing, EventArgs.Empty)
+                                                End Sub)
+    End Function
+
+    <Fact>
+    Public Sub PermissionPowerSearch_SavesTheSearchAndOpensItsReport()
+        Dim frmMain As Form = RunPowerSearch(LocalShare, "Shares of localhost")
+
+        Assert.Equal(New String() {"Unable to access """ & LocalShare & """"}, mMessages.ToArray())
+        ' The report window opens on the search and collects its share (absent here).
+        Dim objInfo As BuiltinReportSelectionInfo = CType(frmMain.MdiChildren.Single(), frmPowerSearchReports).BRSelectionInfoObject
+        Assert.False(objInfo.IsDialogCancelled)
+        Assert.Equal("Shares of localhost", objInfo.SearchReportName)
+    End Sub
+
+    <Fact>
+    Public Sub SavedPowerSearch_ListsTheSavedSearchAndRunsItsShares()
+        RunPowerSearch(LocalShare, "Shares of localhost").MdiChildren.Single().Dispose()
+        mMessages.Clear()
+        Dim lstSaved As New List(Of String)
+        Dim frmMain As Form = RunTask("SavedPowerSearch", Sub(frmSaved)
+                                                             Dim lvwSaved As ListView = Field(frmSaved, "lstSavedReports")
+                                                             lstSaved.AddRange(lvwSaved.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+                                                             lvwSaved.Items(0).Selected = True
+                                                             Call_(frmSaved, "cmdGenerate_Click", Nothing, EventArgs.Empty)
+                                                         End Sub)
+
+        Assert.Equal(New String() {"Shares of localhost"}, lstSaved.ToArray())
+        Dim objInfo As BuiltinReportSelectionInfo = CType(frmMain.MdiChildren.Single(), frmPowerSearchReports).BRSelectionInfoObject
+        Assert.Equal("Shares of localhost", objInfo.SearchReportName)
+        Assert.Equal(LocalShare, objInfo.SharedFolderList(0))
+    End Sub
+
+    <Fact>
+    Public Sub DacReports_StopAtTheWindowsVersionGate()
+        Dim frmMain As Form = RunTask("DACReports", Sub(frmWizard)
+                                                    End Sub)
+        Assert.Equal(New String() {"The DAC Reports can run on Windows 8, Windows Server 2012 and later version computers only."}, mMessages.ToArray())
+        Assert.Empty(frmMain.MdiChildren)
+    End Sub
+
+    <Fact>
+    Public Sub Compare_AsksForAnOptionAndTwoSharesAndStopsAtReadingThem()
+        RunTask("Compare", Sub(frmWizard)
+                               Call_(frmWizard, "cmdCancel_Click", Nothing, EventArgs.Empty)
+                               CType(Field(frmWizard, "CompareSharesRadio"), RadioButton).Checked = True
+                               Call_(frmWizard, "cmdCancel_Click", Nothing, EventArgs.Empty)
+                               CType(Field(frmWizard, "txtBase"), TextBox).Text = "\\localhost\data"
+                               CType(Field(frmWizard, "CompareTextBox"), TextBox).Text = "\\localhost\data"
+                               Call_(frmWizard, "cmdCancel_Click", Nothing, EventArgs.Empty)
+                               ' Two shares of this computer: the first is read (absent here).
+                               CType(Field(frmWizard, "CompareTextBox"), TextBox).Text = "\\localhost\other"
+                               Call_(frmWizard, "cmdCancel_Click", Nothing, EventArgs.Empty)
+                               Call_(frmWizard, "OnCloseClick", Nothing, EventArgs.Empty)
+                           End Sub)
+        Assert.Equal(New String() {"Select at least one compare ACLs option", "Specify two different shared folders", "Unable to access """ & LocalShare & """"}, mMessages.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub SecurityViewer_AsksForAServerAndStopsAtBindingToIt()
+        Dim frmMain As Form = RunTask("SecurityViewer", Sub(frmAny)
+                                                        End Sub)
+        Dim frmViewer As Form = frmMain.MdiChildren.Single()
+        Assert.Equal("Security Viewer", frmViewer.Text)
+        CloseDialogsWhile(Function(f) f Is frmMain,
+                          Sub()
+                              Call_(frmViewer, "OnConnectClick", Nothing, EventArgs.Empty)
+                              CType(Field(frmViewer, "SearchTextBox"), TextBox).Text = "localhost"
+                              CType(Field(frmViewer, "EnableCheckBox"), CheckBox).Checked = True
+                              Call_(frmViewer, "OnConnectClick", Nothing, EventArgs.Empty)
+                          End Sub)
+        ' The second try shows the status updater's window and stops at binding to the server
+        ' (NetAPI, absent here).
+        Assert.Equal(New String() {"Enter a server name.", "Form"}, mMessages.Take(2).ToArray())
+        Assert.StartsWith("Unable to determine domain name to which the computer belongs.", mMessages.Last())
+        ' No server was connected, so none is listed under the configured servers.
+        Assert.Equal("Click here to add servers", CType(Field(frmViewer, "FolderTree"), TreeView).Nodes(0).Nodes.Cast(Of TreeNode).Single().Text)
+    End Sub
+
+    <Fact>
+    Public Sub BuiltinPermissionReport_AccountReportWithNoAccountAsksForOne()
+        RunTask("BuitinPermissionsReport", Sub(frmWizard)
+                                              Dim tvwReports As TreeView = Field(frmWizard, "tvwBuiltinReport")
+                                              tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes.Cast(Of TreeNode).First(Function(n) CInt(n.Name.Replace("Report", "")) > 220)
+                                              Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                              CType(Field(frmWizard, "grdSelectedAccounts"), DataGridView).Rows.Add("Click here to add user or group accounts")
+                                              Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                          End Sub)
+        Assert.Equal(New String() {"Select at least one user/group account."}, mMessages.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub BuiltinResourcesReport_WithNoServerAsksForOne()
+        Dim objInfo As BuiltinReportSelectionInfo = Nothing
+        RunTask("BuiltinResourcesReport", Sub(frmWizard)
+                                             Dim tvwReports As TreeView = Field(frmWizard, "tvwBuiltinReports")
+                                             tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes(0)
+                                             objInfo = Field(frmWizard, "_reportSelection")
+                                             Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                             Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                         End Sub)
+        Assert.Equal("Shares and Resources", objInfo.ReportCategory)
+        Assert.Equal(New String() {"Please configure atleast one server"}, mMessages.ToArray())
+        Assert.True(objInfo.IsDialogCancelled)
+    End Sub
+
+End Class
