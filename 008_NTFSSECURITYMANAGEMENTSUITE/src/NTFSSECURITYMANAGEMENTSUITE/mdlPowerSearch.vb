@@ -127,9 +127,9 @@ Partial Friend Class ProgressDialog
 
 #End Region
 
-    Private Sub frmProgressDialog_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Activated
-        ' Activated fires whenever the form regains focus. The flag makes the collector run once
-        ' per load. It is set before the call, so activations raised by DoEvents inside the
+    Private Sub frmProgressDialog_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Activated, Me.Shown
+        ' Activated fires whenever the form regains focus, and Shown once where the dialog never
+        ' gets the focus (no window manager). The flag makes the collector run once per load. It is set before the call, so activations raised by DoEvents inside the
         ' collector do not start it again.
         If Not blnActivated Then
             If Not gProcessingInfo Is Nothing Then
