@@ -481,7 +481,7 @@ Partial Friend Class RevokePermissionWizard
                 If Not objRow.IsNewRow AndAlso Not ISEmpty(objRow.Cells(0).Value & "") AndAlso CStr(objRow.Cells(0).Value) <> "Click here to add shared folder" Then .SharedFolderList.Add(Trim(objRow.Cells(0).Value))
             Next
             If DailyRadioButton.Checked Then CollectReplaceUsers()
-            .RemoveAllAccount = OnceRadioButton.Checked
+            .RemoveAllAccount = OnceRadioButton.Checked Or FolderModeRadioButton.Checked
             .RemoveSelectedAccount = DailyRadioButton.Checked
             .RemoveOrphanedAccount = ScheduleRadioButton.Checked
             .OrphanedSID = SelectedOrphanedSID
