@@ -1,0 +1,172 @@
+Option Strict Off
+
+Imports System.IO
+Imports System.Reflection
+Imports System.Text.RegularExpressions
+Imports System.Windows.Forms
+Imports NTFSSecurityManagementSuiteCommon
+Imports Xunit
+
+' 008, the main program's manager jobs: each opens from its ribbon task through the main window's
+' dispatcher, its wizard is driven in code as a user would (controls filled, Next/Finish pressed)
+' from inside the wizard's own message loop, and what it recorded is read back. NTFS ACL writes are
+' absent here, so each run ends with the manager's "not supported" error in its status.
+Public Class ManagerJobsTests
+
+    Private Shared ReadOnly mShell As Assembly = Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NTFS Security Management Suite.exe"))
+    Private Const Members As BindingFlags = BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance
+
+    Private ReadOnly mDataFolder As String
+    Private ReadOnly mShare As String
+
+    Public Sub New()
+        Dim strRoot As String = Path.Combine(Path.GetTempPath(), "ManagerJobsTests-" & Guid.NewGuid().ToString("N"))
+        mDataFolder = Path.Combine(strRoot, "Pelvera NTFS Security Management Suite")
+        Directory.CreateDirectory(Path.Combine(mDataFolder, "Settings"))
+        mGlob.CommonAppDataPath = strRoot
+        mGlob.CommonApplicationPath = Nothing
+        ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = mDataFolder
+        ProductConfiguration.ConfigurationManager.Serialize()
+        mShare = Path.Combine(strRoot, "Share")
+        Directory.CreateDirectory(Path.Combine(mShare, "Sub"))
+        mShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+    End Sub
+
+    ''' <summary>A control or other member of a form, by the name its code uses.</summary>
+    Private Shared Function Field(ByVal objForm As Object, ByVal strName As String) As Object
+        Dim objType As Type = objForm.GetType()
+        Do
+            Dim objProperty As PropertyInfo = objType.GetProperty(strName, Members Or BindingFlags.DeclaredOnly)
+            If objProperty IsNot Nothing Then Return objProperty.GetValue(objForm)
+            Dim objField As FieldInfo = objType.GetField(strName, Members Or BindingFlags.DeclaredOnly)
+            If objField IsNot Nothing Then Return objField.GetValue(objForm)
+            objType = objType.BaseType
+        Loop
+    End Function
+
+    Private Shared Sub Click(ByVal objForm As Form, ByVal strButton As String)
+        CType(Field(objForm, strButton), Button).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Presses the wizard's Next until Finish closes it (at most 10 presses).</summary>
+    Private Shared Sub NextToFinish(ByVal frmWizard As Form, ByVal strNext As String)
+        For intStep As Integer = 1 To 10
+            If Not frmWizard.Visible Then Exit For
+            Click(frmWizard, strNext)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Runs a ribbon task on a new main window. Each form the job shows is handed once to the step
+    ''' driver named by its class (from inside that form's message loop); a form with no driver has
+    ''' its texts kept and is hidden, which ends its ShowDialog. Returns the kept texts.
+    ''' </summary>
+    Private Shared Function RunTask(ByVal strTask As String, ByVal objDrivers As Dictionary(Of String, Action(Of Form))) As List(Of String)
+        Dim frmMain As Form = CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.MainForm")), Form)
+        Dim lstShown As New List(Of String)
+        Dim lstDriven As New List(Of Form)
+        frmMain.Show()
+        Dim tmrSteps As New Timer With {.Interval = 300}
+        AddHandler tmrSteps.Tick, Sub()
+                                      For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                          If frmOpen Is frmMain OrElse Not frmOpen.Visible OrElse lstDriven.Contains(frmOpen) OrElse Not frmOpen.Modal Then Continue For
+                                          lstDriven.Add(frmOpen)
+                                          ' A progress dialog runs its job and closes itself.
+                                          If frmOpen.GetType().Name.Contains("Progress") Then Continue For
+                                          If objDrivers.ContainsKey(frmOpen.GetType().Name) Then
+                                              objDrivers(frmOpen.GetType().Name)(frmOpen)
+                                          Else
+                                              lstShown.Add(frmOpen.GetType().Name & ": " & AllTexts(frmOpen))
+                                              frmOpen.Visible = False
+                                          End If
+                                      Next
+                                  End Sub
+        tmrSteps.Start()
+        Try
+            CObj(frmMain).RunRibbonTask(strTask)
+            For intWait As Integer = 1 To 5
+                Threading.Thread.Sleep(100)
+                Application.DoEvents()
+            Next
+        Finally
+            tmrSteps.Stop()
+            For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot frmMain AndAlso Not lstDriven.Contains(f))
+                lstShown.Add(frmOpen.GetType().Name & ": " & AllTexts(frmOpen))
+            Next
+            For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
+                frmOpen.Dispose()
+            Next
+        End Try
+        Return lstShown
+    End Function
+
+    Private Shared Function AllTexts(ByVal objControl As Control) As String
+        Dim strTexts As String = objControl.Text
+        If TypeOf objControl Is DataGridView Then
+            For Each objRow As DataGridViewRow In CType(objControl, DataGridView).Rows
+                For Each objCell As DataGridViewCell In objRow.Cells
+                    strTexts &= "|" & CStr(objCell.Value & "")
+                Next
+            Next
+        ElseIf TypeOf objControl Is ListView Then
+            For Each objItem As ListViewItem In CType(objControl, ListView).Items
+                For Each objSub As ListViewItem.ListViewSubItem In objItem.SubItems
+                    strTexts &= "|" & objSub.Text
+                Next
+            Next
+        End If
+        For Each objChild As Control In objControl.Controls
+            strTexts &= "|" & AllTexts(objChild)
+        Next
+        Return strTexts
+    End Function
+
+    Private Function ActivityLog() As String
+        Dim strLog As String = Path.Combine(mDataFolder, "Activitylog.log")
+        Return If(File.Exists(strLog), File.ReadAllText(strLog), "")
+    End Function
+
+
+    ''' <summary>The texts of the history window a ribbon task opens (its grid's cells among them).</summary>
+    Private Shared Function HistoryTexts(ByVal strTask As String) As String
+        Return String.Join(vbLf, RunTask(strTask, New Dictionary(Of String, Action(Of Form))).Where(Function(s) s.StartsWith("frm")))
+    End Function
+
+    <Fact>
+    Public Sub GrantAndRevoke_ChoicesReachCollectAndAreLoggedAndShownInTheHistory()
+        Dim objGrant As New Dictionary(Of String, Action(Of Form)) From {
+            {"GrantPermissionWizard", Sub(frmWizard As Form)
+                                          ' The rows as the share and account pickers add them.
+                                          CType(Field(frmWizard, "grdFolders"), DataGridView).Rows.Add(mShare)
+                                          Click(frmWizard, "cmdCancel")
+                                          CType(Field(frmWizard, "grdSelectedAccounts"), DataGridView).Rows.Add("Everyone", "Group")
+                                          Click(frmWizard, "cmdCancel")
+                                          CType(Field(frmWizard, "FolderTree"), TreeView).Nodes(0).Checked = True
+                                          NextToFinish(frmWizard, "cmdCancel")
+                                      End Sub}}
+        Dim objRevoke As New Dictionary(Of String, Action(Of Form)) From {
+            {"RevokePermissionWizard", Sub(frmWizard As Form)
+                                           CType(Field(frmWizard, "FolderModeRadioButton"), RadioButton).Checked = True
+                                           Click(frmWizard, "cmdCancel")
+                                           CType(Field(frmWizard, "SourceGrid"), DataGridView).Rows.Add(mShare, "", "")
+                                           NextToFinish(frmWizard, "cmdCancel")
+                                       End Sub}}
+
+        Dim strGrantSummary As String = String.Join("", RunTask("GrantPermissions", objGrant))
+        Dim strRevokeSummary As String = String.Join("", RunTask("RevokePermissions", objRevoke))
+        Dim strHistory As String = HistoryTexts("PermissionsHistory")
+
+        Assert.Contains("Folders: " & mShare & vbCrLf & "Accounts: Everyone" & vbCrLf & "Permissions: Full Control" & vbCrLf & "Access type: Allow", strGrantSummary)
+        Assert.Contains("Folders: " & mShare, strRevokeSummary)
+        ' Both reached the manager with the folder (revoking all of its accounts) and stopped at the ACL.
+        Dim strLog As String = ActivityLog()
+        Assert.Contains("<Grant permissions>", strLog)
+        Assert.Contains("<Revoke permissions>", strLog)
+        Assert.Equal(2, Regex.Matches(strLog, "Operation is not supported on this platform").Count)
+        Assert.Contains("|<Grant permissions>|", strHistory)
+        Assert.Contains("|Everyone|" & mShare & "|Full Control|Allow|This folder, subfolders and files|", strHistory)
+        Assert.Contains("|<Revoke permissions>|", strHistory)
+    End Sub
+
+End Class
