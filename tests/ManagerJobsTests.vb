@@ -103,6 +103,8 @@ Public Class ManagerJobsTests
 
     Private Shared Function AllTexts(ByVal objControl As Control) As String
         Dim strTexts As String = objControl.Text
+        ' Mono's message box paints its text.
+        If objControl.GetType().Name = "MessageBoxForm" Then strTexts &= CStr(Field(objControl, "msgbox_text"))
         If TypeOf objControl Is DataGridView Then
             For Each objRow As DataGridViewRow In CType(objControl, DataGridView).Rows
                 For Each objCell As DataGridViewCell In objRow.Cells
@@ -167,6 +169,23 @@ Public Class ManagerJobsTests
         Assert.Contains("|<Grant permissions>|", strHistory)
         Assert.Contains("|Everyone|" & mShare & "|Full Control|Allow|This folder, subfolders and files|", strHistory)
         Assert.Contains("|<Revoke permissions>|", strHistory)
+    End Sub
+
+    <Fact>
+    Public Sub Copy_TheEvaluationAllowsTenCopyOperations()
+        mGlob.CheckEval(False, "NTFS Security Manager", "")
+        Dim objHelpers As Type = mShell.GetType("NtfsSecurityReports.ReportHelpers")
+        CObj(mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler").GetValue(Nothing)).CheckDb("ViewReport")
+        ' Nine copy operations recorded, as the copy job records each one.
+        For intCopy As Integer = 1 To 9
+            objHelpers.GetMethod("AddCopyPermisssionReport").Invoke(Nothing, {"<Copy Permissions>", New List(Of String) From {mShare}, New List(Of String) From {mShare & "2"}, New ListView, "", New List(Of String), True, New List(Of String)})
+        Next
+        Assert.Contains(RunTask("CopyPermissions", New Dictionary(Of String, Action(Of Form))), Function(s) s.StartsWith("FrmCopyPermissionsWizard:"))
+
+        objHelpers.GetMethod("AddCopyPermisssionReport").Invoke(Nothing, {"<Copy Permissions>", New List(Of String) From {mShare}, New List(Of String) From {mShare & "2"}, New ListView, "", New List(Of String), True, New List(Of String)})
+        Dim lstShown As List(Of String) = RunTask("CopyPermissions", New Dictionary(Of String, Action(Of Form)))
+        Assert.DoesNotContain(lstShown, Function(s) s.StartsWith("FrmCopyPermissionsWizard:"))
+        Assert.Contains(lstShown, Function(s) s.Contains("maximum of 10 copy operations"))
     End Sub
 
 End Class
