@@ -527,8 +527,8 @@ Partial Public Class frmReplacePermissionsWizard
     ''' depend on is present.
     ''' </summary>
     Private Sub DisableSecondaryControls()
-        optApply.Enabled = False
-        optExportToAccount.Enabled = False
+        GroupBox1.Enabled = False
+        GroupBox2.Enabled = False
         PrincipalLabel.Enabled = False
         PrincipalComboBox.Enabled = False
         InheritCheckBox.Enabled = False

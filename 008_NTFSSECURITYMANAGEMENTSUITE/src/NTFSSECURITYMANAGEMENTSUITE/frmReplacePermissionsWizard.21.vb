@@ -140,6 +140,10 @@ Partial Public Class frmReplacePermissionsWizard
         Catch exp As Exception
         End Try
     End Sub
+    ''' <summary>Next is offered once a shared folder is added (Load leaves it disabled on step 1).</summary>
+    Private Sub EnableNextOnFolderAdded(ByVal sender As Object, ByVal e As DataGridViewRowsAddedEventArgs) Handles PermissionsGrid.RowsAdded
+        CancelButton.Enabled = True
+    End Sub
     Private Sub ClearUserPlaceholderSelection(ByVal e As System.Object, ByVal m As System.EventArgs) Handles AccountsGrid.SelectionChanged
         Dim blnNeedCancel As Boolean
         Try
