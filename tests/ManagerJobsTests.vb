@@ -55,11 +55,14 @@ Public Class ManagerJobsTests
             If Not frmWizard.Visible Then Exit For
             Click(frmWizard, strNext)
         Next
+        ' A wizard that did not finish is hidden (its run ends cancelled).
+        frmWizard.Visible = False
     End Sub
 
     ''' <summary>
     ''' Runs a ribbon task on a new main window. Each form the job shows is handed once to the step
-    ''' driver named by its class (from inside that form's message loop); a form with no driver has
+    ''' driver named by its class (posted to that form's message loop, so the dialogs it opens are
+    ''' seen in turn); a form with no driver has
     ''' its texts kept and is hidden, which ends its ShowDialog. Returns the kept texts.
     ''' </summary>
     Private Shared Function RunTask(ByVal strTask As String, ByVal objDrivers As Dictionary(Of String, Action(Of Form))) As List(Of String)
@@ -75,7 +78,7 @@ Public Class ManagerJobsTests
                                           ' A progress dialog runs its job and closes itself.
                                           If frmOpen.GetType().Name.Contains("Progress") Then Continue For
                                           If objDrivers.ContainsKey(frmOpen.GetType().Name) Then
-                                              objDrivers(frmOpen.GetType().Name)(frmOpen)
+                                              frmOpen.BeginInvoke(objDrivers(frmOpen.GetType().Name), frmOpen)
                                           Else
                                               lstShown.Add(frmOpen.GetType().Name & ": " & AllTexts(frmOpen))
                                               frmOpen.Visible = False
@@ -186,6 +189,27 @@ Public Class ManagerJobsTests
         Dim lstShown As List(Of String) = RunTask("CopyPermissions", New Dictionary(Of String, Action(Of Form)))
         Assert.DoesNotContain(lstShown, Function(s) s.StartsWith("FrmCopyPermissionsWizard:"))
         Assert.Contains(lstShown, Function(s) s.Contains("maximum of 10 copy operations"))
+    End Sub
+
+    <Fact>
+    Public Sub Replace_ChoicesReachCollectAndAreShownInTheHistory()
+        Dim objReplace As New Dictionary(Of String, Action(Of Form)) From {
+            {"frmReplacePermissionsWizard", Sub(frmWizard As Form)
+                                                Dim objFolders As DataGridView = CType(Field(frmWizard, "PermissionsGrid"), DataGridView)
+                                                objFolders.Rows(objFolders.Rows.Add()).Cells(0).Value = mShare
+                                                Click(frmWizard, "CancelButton")
+                                                CType(Field(frmWizard, "SearchTextBox"), TextBox).Text = "Everyone"
+                                                CType(Field(frmWizard, "AccountsGrid"), DataGridView).Rows.Add("builtin\users", "Group", "")
+                                                NextToFinish(frmWizard, "CancelButton")
+                                            End Sub}}
+        Dim strSummary As String = String.Join("", RunTask("CopyAccountPermissions", objReplace))
+        Dim strHistory As String = HistoryTexts("PermissionsHistory")
+
+        Assert.Contains("Folders: " & mShare & vbCrLf & "Copy permissions from: Everyone" & vbCrLf & "Copy permissions to: builtin\users", strSummary)
+        Assert.Contains("Copy Permissions From:" & vbCrLf & "   Everyone" & vbCrLf & "Copy Permissions To:" & vbCrLf & "   builtin\users", ActivityLog())
+        Assert.Contains("Operation is not supported on this platform", ActivityLog())
+        Assert.Contains("|<Copy Account permissions>|", strHistory)
+        Assert.Contains("|Copy Permissions From: Everyone -> Copy Permissions To: builtin\users|" & mShare & "|", strHistory)
     End Sub
 
 End Class
