@@ -212,4 +212,26 @@ Public Class ManagerJobsTests
         Assert.Contains("|Copy Permissions From: Everyone -> Copy Permissions To: builtin\users|" & mShare & "|", strHistory)
     End Sub
 
+    <Fact>
+    Public Sub Templates_ASavedTemplateIsListedByTheTemplatesScreen()
+        Dim objReplace As New Dictionary(Of String, Action(Of Form)) From {
+            {"frmReplacePermissionsWizard", Sub(frmWizard As Form)
+                                                Dim objFolders As DataGridView = CType(Field(frmWizard, "PermissionsGrid"), DataGridView)
+                                                objFolders.Rows(objFolders.Rows.Add()).Cells(0).Value = mShare
+                                                Click(frmWizard, "CancelButton")
+                                                CType(Field(frmWizard, "SearchTextBox"), TextBox).Text = "Everyone"
+                                                CType(Field(frmWizard, "AccountsGrid"), DataGridView).Rows.Add("builtin\users", "Group", "")
+                                                Click(frmWizard, "CancelButton")
+                                                ' Finish with a name saves the template; Close leaves without applying it.
+                                                CType(Field(frmWizard, "TargetTextBox"), TextBox).Text = "Replace template"
+                                                Click(frmWizard, "CancelButton")
+                                                Click(frmWizard, "NextButton")
+                                            End Sub}}
+        RunTask("CopyAccountPermissions", objReplace)
+        Dim strTemplates As String = String.Join("", RunTask("SavedTemplates", New Dictionary(Of String, Action(Of Form))))
+
+        Assert.Contains("|Replace template||Replace|", strTemplates)
+        Assert.DoesNotContain("Copy Account permissions", ActivityLog())
+    End Sub
+
 End Class
