@@ -234,4 +234,18 @@ Public Class ManagerJobsTests
         Assert.DoesNotContain("Copy Account permissions", ActivityLog())
     End Sub
 
+    <Fact>
+    Public Sub CentralAccessPolicies_TheRecordedRunsAreShownInTheCapHistory()
+        ' The CAP wizards need System.Activities (absent in Mono) and Windows 8/2012; the rows are
+        ' written by what the jobs call after Collect("ApplyCAP"/"RevokeCAPRules").
+        Dim objHelpers As Type = mShell.GetType("NtfsSecurityReports.ReportHelpers")
+        CObj(mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler").GetValue(Nothing)).CheckDb("ViewReport")
+        objHelpers.GetMethod("AddApplyCAPReport").Invoke(Nothing, {"<Apply Central Access Policy>", New List(Of String) From {mShare}, "Finance Policy", "", New List(Of String) From {"Apply to sub-folders"}, False, New List(Of String) From {"Operation is not supported on this platform."}})
+        objHelpers.GetMethod("AddRevokeCAPReport").Invoke(Nothing, {"<Revoke Central Access Policy>", New List(Of String) From {mShare}, "Finance Policy", "", New List(Of String), True, New List(Of String)})
+
+        Dim strHistory As String = HistoryTexts("CAPHistory")
+        Assert.Contains("|<Apply Central Access Policy>|", strHistory)
+        Assert.Contains("|" & mShare & "|Finance Policy|Apply to sub-folders.|Task completed with the following errors." & vbCrLf & "Errors: Operation is not supported on this platform.|<Revoke Central Access Policy>|", strHistory)
+    End Sub
+
 End Class
