@@ -277,9 +277,13 @@ Partial Public Class frmManageSharePermissionWizard
 #End Region
 
 
-    ''' <summary>Shows the rule being applied in the main window's status bar.</summary>
+    ''' <summary>
+    ''' Shows the rule being applied in the main window's status bar and stores the shares with it
+    ''' as the action the share permission evaluator runs (tblSelectedShare).
+    ''' </summary>
     Private Sub Add_MsgInStatusMessage(ByVal strMessage As String)
         My.Forms.MainForm.msg.Text = strMessage
+        SaveAllShareIntoDB(strMessage)
     End Sub
 End Class
 End Namespace
