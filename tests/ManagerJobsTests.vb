@@ -52,11 +52,11 @@ Public Class ManagerJobsTests
     ''' <summary>Presses the wizard's Next until Finish closes it (at most 10 presses).</summary>
     Private Shared Sub NextToFinish(ByVal frmWizard As Form, ByVal strNext As String)
         For intStep As Integer = 1 To 10
-            If Not frmWizard.Visible Then Exit For
+            If Not frmWizard.Visible OrElse frmWizard.DialogResult <> DialogResult.None Then Exit For
             Click(frmWizard, strNext)
         Next
-        ' A wizard that did not finish is hidden (its run ends cancelled).
-        frmWizard.Visible = False
+        ' A wizard that did not finish is hidden.
+        If frmWizard.DialogResult = DialogResult.None Then frmWizard.Visible = False
     End Sub
 
     ''' <summary>
@@ -246,6 +246,37 @@ Public Class ManagerJobsTests
         Dim strHistory As String = HistoryTexts("CAPHistory")
         Assert.Contains("|<Apply Central Access Policy>|", strHistory)
         Assert.Contains("|" & mShare & "|Finance Policy|Apply to sub-folders.|Task completed with the following errors." & vbCrLf & "Errors: Operation is not supported on this platform.|<Revoke Central Access Policy>|", strHistory)
+    End Sub
+
+    <Fact>
+    Public Sub SharePermissions_TheSharesAccountsAndRuleAreStoredForTheEvaluator()
+        Dim strShare As String = "\\" & Environment.MachineName & "\Share"
+        Dim objShare As New Dictionary(Of String, Action(Of Form)) From {
+            {"frmManageSharePermissionWizard", Sub(frmWizard As Form)
+                                                   Dim objShares As DataGridView = CType(Field(frmWizard, "_shareFoldersGrid"), DataGridView)
+                                                   objShares.Rows(objShares.Rows.Add(strShare)).Tag = Environment.UserDomainName
+                                                   Click(frmWizard, "cmdNext")
+                                                   CType(Field(frmWizard, "_modifyRadio"), RadioButton).Checked = True
+                                                   CType(Field(frmWizard, "_selectedFoldersGrid"), DataGridView).Rows.Add("Everyone", "Group", "")
+                                                   CType(Field(frmWizard, "_inheritanceComboBox"), ComboBox).SelectedItem = "Allow"
+                                                   CType(Field(frmWizard, "_appliesToComboBox"), ComboBox).SelectedItem = "Read"
+                                                   CType(Field(frmWizard, "_domainComboBox"), ComboBox).SelectedIndex = 2
+                                                   NextToFinish(frmWizard, "cmdNext")
+                                               End Sub}}
+        RunTask("ManageSharePermissions", objShare)
+
+        ' The job as 011's evaluator (started next by the main window) reads it.
+        Dim objDatabase As Type = GetType(NTFS_Permission_Evaluator.FrmPermission).Assembly.GetType("NtfsShareEvaluator.SharePermissionDatabase")
+        Dim objArgs As Object() = {New List(Of ACE_Information), Nothing}
+        objDatabase.GetMethod("ReadSpecifiedSharesFromDB").Invoke(Nothing, objArgs)
+        Assert.Equal("Add New Accounts", objArgs(1))
+        Assert.Equal(strShare, Assert.Single(CType(objArgs(0), List(Of ACE_Information))).SharePath)
+        ' The account to add (its domain and the share's local path come from the share's WMI data, absent here).
+        Dim cn As Object = CreateObject("ADODB.Connection")
+        Assert.True(mGlob.OpenConnection(cn, mGlob.CurrentPath("SharePermissionManager.dat", True)))
+        Dim rs As Object = cn.Execute("Select * from [tblAddedAccountsList]")
+        Assert.Equal({strShare, "Everyone", "Read", "Allow"}, {rs("Share Path").Value, rs("Account Name").Value, rs("Permissions").Value, rs("Access Type").Value})
+        mGlob.CloseConnection(cn)
     End Sub
 
 End Class
