@@ -83,18 +83,18 @@ Partial Public Class frmManagerPowerSearchWizard
     Friend WithEvents SummaryGrid As System.Windows.Forms.DataGridView
 
     Public Property DCOption As Integer
-    Public Property SelectedDC As Dictionary(Of String, String)
-    Public Property SelectedWk As Dictionary(Of String, String)
+    Public Property SelectedDC As New Dictionary(Of String, String)
+    Public Property SelectedWk As New Dictionary(Of String, String)
 
     Public Property SelectedServerUserEnumMode As Dictionary(Of Integer, String)
-    Public Property SelectedUserEnumMode As Dictionary(Of Integer, String)
+    Public Property SelectedUserEnumMode As New Dictionary(Of Integer, String)
 
     Public Property IsUser As Boolean
     Public Property IsLocalGroup As Boolean
     Public Property IsGlobalGroup As Boolean
-    Public Property BasicPermissions As List(Of String)
-    Public Property CommonPermissions As List(Of String)
-    Public Property AdvancedPermissions As List(Of String)
+    Public Property BasicPermissions As New List(Of String)
+    Public Property CommonPermissions As New List(Of String)
+    Public Property AdvancedPermissions As New List(Of String)
 
     Public Property SearchReportName As String
 
@@ -137,8 +137,8 @@ Partial Public Class frmManagerPowerSearchWizard
     End Property
 
 
-    Public Property SearchStartStringlist As List(Of String)
-    Public Property SearchEndStringlist As List(Of String)
+    Public Property SearchStartStringlist As New List(Of String)
+    Public Property SearchEndStringlist As New List(Of String)
 
 
     ''' <summary>
