@@ -27,6 +27,8 @@ Public Class ManagerJobsTests
         mGlob.CommonApplicationPath = Nothing
         ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = mDataFolder
         ProductConfiguration.ConfigurationManager.Serialize()
+        ' The manager's files (019 DataHandler), as the program's start points them.
+        mGlob.GStr_AppPath = mDataFolder & Path.DirectorySeparatorChar
         mShare = Path.Combine(strRoot, "Share")
         Directory.CreateDirectory(Path.Combine(mShare, "Sub"))
         mShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
@@ -43,6 +45,11 @@ Public Class ManagerJobsTests
             objType = objType.BaseType
         Loop
     End Function
+
+    ''' <summary>A form's own method, by name.</summary>
+    Private Shared Sub Run(ByVal objForm As Form, ByVal strMethod As String, ByVal ParamArray objArgs() As Object)
+        objForm.GetType().GetMethod(strMethod, Members).Invoke(objForm, objArgs)
+    End Sub
 
     Private Shared Sub Click(ByVal objForm As Form, ByVal strButton As String)
         CType(Field(objForm, strButton), Button).PerformClick()
@@ -277,6 +284,26 @@ Public Class ManagerJobsTests
         Dim rs As Object = cn.Execute("Select * from [tblAddedAccountsList]")
         Assert.Equal({strShare, "Everyone", "Read", "Allow"}, {rs("Share Path").Value, rs("Account Name").Value, rs("Permissions").Value, rs("Access Type").Value})
         mGlob.CloseConnection(cn)
+    End Sub
+
+    <Fact>
+    Public Sub ManagerPowerSearch_TheSearchIsSavedListedAndOpenedInTheViewer()
+        Dim objSearch As New Dictionary(Of String, Action(Of Form)) From {
+            {"frmManagerPowerSearchWizard", Sub(frmWizard As Form)
+                                                ' What Add does with a typed path once it is found valid.
+                                                Run(frmWizard, "AddSharedFolderRow", Field(frmWizard, "ResultsGrid"), mShare, Field(frmWizard, "_sharedFolderCollection"), "")
+                                                Run(frmWizard, "UpdateControlStates")
+                                                For intStep As Integer = 1 To 3
+                                                    Click(frmWizard, "cmdCancel")
+                                                Next
+                                                CType(Field(frmWizard, "SearchEndTextBox"), TextBox).Text = "Manager search"
+                                                NextToFinish(frmWizard, "cmdCancel")
+                                            End Sub}}
+        Dim strViewer As String = String.Join("", RunTask("ManagerDACLPowerSearch", objSearch))
+        Dim strSaved As String = String.Join("", RunTask("ManagerSavedPowerSearch", New Dictionary(Of String, Action(Of Form))))
+
+        Assert.Contains("frmManagerPowerSearchReports: Power Search Reports - Manager search|", strViewer)
+        Assert.Contains("|Manager search|", strSaved)
     End Sub
 
 End Class
