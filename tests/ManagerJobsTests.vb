@@ -27,8 +27,9 @@ Public Class ManagerJobsTests
         mGlob.CommonApplicationPath = Nothing
         ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = mDataFolder
         ProductConfiguration.ConfigurationManager.Serialize()
-        ' The manager's files (019 DataHandler), as the program's start points them.
-        mGlob.GStr_AppPath = mDataFolder & Path.DirectorySeparatorChar
+        ' The program's files (015 and 019 DataHandler), as the program's start points them.
+        mGlob.GStr_AppPath = mGlob.CurrentPath("", True)
+        CObj(mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler").GetValue(Nothing)).GStr_Path = mGlob.GStr_AppPath
         mShare = Path.Combine(strRoot, "Share")
         Directory.CreateDirectory(Path.Combine(mShare, "Sub"))
         mShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
