@@ -106,6 +106,11 @@ Partial Friend Class RevokePermissionWizard
         _isFolderMode = FolderModeRadioButton.Checked
     End Sub
 
+    ''' <summary>Select... (the orphaned-SID screen) is offered while the orphaned SIDs option is chosen.</summary>
+    Private Sub OrphanedSIDOption_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ScheduleRadioButton.CheckedChanged
+        ImportButton.Enabled = ScheduleRadioButton.Checked
+    End Sub
+
     ''' <summary>The link row of the shared folder grid opens the share picker.</summary>
     Private Sub SourceGrid_CellClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles SourceGrid.CellClick
         If e.RowIndex < 0 Or e.ColumnIndex <> 0 Then Exit Sub
