@@ -307,4 +307,22 @@ Public Class ManagerJobsTests
         Assert.Contains("|Manager search|", strSaved)
     End Sub
 
+    <Fact>
+    Public Sub Revoke_TheOrphanedSidScreenScansTheChosenFoldersAcls()
+        Dim objRevoke As New Dictionary(Of String, Action(Of Form)) From {
+            {"RevokePermissionWizard", Sub(frmWizard As Form)
+                                           CType(Field(frmWizard, "AccountModeRadioButton"), RadioButton).Checked = True
+                                           Click(frmWizard, "cmdCancel")
+                                           CType(Field(frmWizard, "SourceGrid"), DataGridView).Rows.Add(mShare, "", "")
+                                           Click(frmWizard, "cmdCancel")
+                                           CType(Field(frmWizard, "ScheduleRadioButton"), RadioButton).Checked = True
+                                           Click(frmWizard, "ImportButton")
+                                           frmWizard.Visible = False
+                                       End Sub}}
+        Dim lstShown As List(Of String) = RunTask("RevokePermissions", objRevoke)
+
+        Assert.Contains(lstShown, Function(s) s.StartsWith("frmOrphanedSID:") AndAlso s.EndsWith("No data found"))
+        Assert.Contains("frmOrphanedSID-GetOrphanedSID" & vbTab & "5" & vbTab & "Operation is not supported on this platform.", File.ReadAllText(Path.Combine(mDataFolder, "PelveraNTFSSecurityManagementSuiteErrorLog.Log")))
+    End Sub
+
 End Class
