@@ -199,17 +199,28 @@ Public Class ManagerJobsTests
         Assert.Contains(lstShown, Function(s) s.Contains("maximum of 10 copy operations"))
     End Sub
 
-    <Fact>
-    Public Sub Replace_ChoicesReachCollectAndAreShownInTheHistory()
-        Dim objReplace As New Dictionary(Of String, Action(Of Form)) From {
+    ''' <summary>
+    ''' The copy-account wizard: a folder, Everyone's permissions copied to builtin\users. Finish with a
+    ''' template name saves the template and Close leaves without applying it.
+    ''' </summary>
+    Private Function ReplaceWizard(ByVal strTemplate As String) As Dictionary(Of String, Action(Of Form))
+        Return New Dictionary(Of String, Action(Of Form)) From {
             {"frmReplacePermissionsWizard", Sub(frmWizard As Form)
                                                 Dim objFolders As DataGridView = CType(Field(frmWizard, "PermissionsGrid"), DataGridView)
                                                 objFolders.Rows(objFolders.Rows.Add()).Cells(0).Value = mShare
                                                 Click(frmWizard, "CancelButton")
                                                 CType(Field(frmWizard, "SearchTextBox"), TextBox).Text = "Everyone"
                                                 CType(Field(frmWizard, "AccountsGrid"), DataGridView).Rows.Add("builtin\users", "Group", "")
-                                                NextToFinish(frmWizard, "CancelButton")
+                                                Click(frmWizard, "CancelButton")
+                                                CType(Field(frmWizard, "TargetTextBox"), TextBox).Text = strTemplate
+                                                Click(frmWizard, "CancelButton")
+                                                If strTemplate <> "" Then Click(frmWizard, "NextButton")
                                             End Sub}}
+    End Function
+
+    <Fact>
+    Public Sub Replace_ChoicesReachCollectAndAreShownInTheHistory()
+        Dim objReplace As Dictionary(Of String, Action(Of Form)) = ReplaceWizard("")
         Dim strSummary As String = String.Join("", RunTask("CopyAccountPermissions", objReplace))
         Dim strHistory As String = HistoryTexts("PermissionsHistory")
 
@@ -222,19 +233,7 @@ Public Class ManagerJobsTests
 
     <Fact>
     Public Sub Templates_ASavedTemplateIsListedByTheTemplatesScreen()
-        Dim objReplace As New Dictionary(Of String, Action(Of Form)) From {
-            {"frmReplacePermissionsWizard", Sub(frmWizard As Form)
-                                                Dim objFolders As DataGridView = CType(Field(frmWizard, "PermissionsGrid"), DataGridView)
-                                                objFolders.Rows(objFolders.Rows.Add()).Cells(0).Value = mShare
-                                                Click(frmWizard, "CancelButton")
-                                                CType(Field(frmWizard, "SearchTextBox"), TextBox).Text = "Everyone"
-                                                CType(Field(frmWizard, "AccountsGrid"), DataGridView).Rows.Add("builtin\users", "Group", "")
-                                                Click(frmWizard, "CancelButton")
-                                                ' Finish with a name saves the template; Close leaves without applying it.
-                                                CType(Field(frmWizard, "TargetTextBox"), TextBox).Text = "Replace template"
-                                                Click(frmWizard, "CancelButton")
-                                                Click(frmWizard, "NextButton")
-                                            End Sub}}
+        Dim objReplace As Dictionary(Of String, Action(Of Form)) = ReplaceWizard("Replace template")
         RunTask("CopyAccountPermissions", objReplace)
         Dim strTemplates As String = String.Join("", RunTask("SavedTemplates", New Dictionary(Of String, Action(Of Form))))
 
