@@ -42,6 +42,11 @@ Partial Friend Class GrantPermissionWizard
                 grdSelectedAccounts.Rows.Add(AddAccountLinkText, "")
                 grdSelectedAccounts.Rows(0).Cells(0).Style.ForeColor = Color.Blue
             End If
+            ' Opened by the modify screen for one share: that share is the folder list.
+            If IsLoadfromModify Then
+                grdFolders.Rows.Add(Modifysharename)
+                txtFolderPath.Enabled = False
+            End If
             ReportHelpers.LoadSavedAccountProfiles(AccountComboBox)
             NoInheritRadioButton.Checked = True
             ScopeComboBox.Text = "This folder, subfolders and files"
