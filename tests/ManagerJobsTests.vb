@@ -1,0 +1,327 @@
+Option Strict Off
+
+Imports System.IO
+Imports System.Reflection
+Imports System.Text.RegularExpressions
+Imports System.Windows.Forms
+Imports NTFSSecurityManagementSuiteCommon
+Imports Xunit
+
+' 008, the main program's manager jobs: each opens from its ribbon task through the main window's
+' dispatcher, its wizard is driven in code as a user would (controls filled, Next/Finish pressed)
+' from inside the wizard's own message loop, and what it recorded is read back. NTFS ACL writes are
+' absent here, so each run ends with the manager's "not supported" error in its status.
+Public Class ManagerJobsTests
+
+    Private Shared ReadOnly mShell As Assembly = Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NTFS Security Management Suite.exe"))
+    Private Const Members As BindingFlags = BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance
+
+    Private ReadOnly mDataFolder As String
+    Private ReadOnly mShare As String
+
+    Public Sub New()
+        Dim strRoot As String = Path.Combine(Path.GetTempPath(), "ManagerJobsTests-" & Guid.NewGuid().ToString("N"))
+        mDataFolder = Path.Combine(strRoot, "Pelvera NTFS Security Management Suite")
+        Directory.CreateDirectory(Path.Combine(mDataFolder, "Settings"))
+        mGlob.CommonAppDataPath = strRoot
+        mGlob.CommonApplicationPath = Nothing
+        ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = mDataFolder
+        ProductConfiguration.ConfigurationManager.Serialize()
+        ' The program's files (015 and 019 DataHandler), as the program's start points them.
+        mGlob.GStr_AppPath = mGlob.CurrentPath("", True)
+        CObj(mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler").GetValue(Nothing)).GStr_Path = mGlob.GStr_AppPath
+        mShare = Path.Combine(strRoot, "Share")
+        Directory.CreateDirectory(Path.Combine(mShare, "Sub"))
+        mShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+    End Sub
+
+    ''' <summary>A control or other member of a form, by the name its code uses.</summary>
+    Private Shared Function Field(ByVal objForm As Object, ByVal strName As String) As Object
+        Dim objType As Type = objForm.GetType()
+        Do
+            Dim objProperty As PropertyInfo = objType.GetProperty(strName, Members Or BindingFlags.DeclaredOnly)
+            If objProperty IsNot Nothing Then Return objProperty.GetValue(objForm)
+            Dim objField As FieldInfo = objType.GetField(strName, Members Or BindingFlags.DeclaredOnly)
+            If objField IsNot Nothing Then Return objField.GetValue(objForm)
+            objType = objType.BaseType
+        Loop
+    End Function
+
+    ''' <summary>A form's own method, by name.</summary>
+    Private Shared Sub Run(ByVal objForm As Form, ByVal strMethod As String, ByVal ParamArray objArgs() As Object)
+        objForm.GetType().GetMethod(strMethod, Members).Invoke(objForm, objArgs)
+    End Sub
+
+    Private Shared Sub Click(ByVal objForm As Form, ByVal strButton As String)
+        CType(Field(objForm, strButton), Button).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Presses the wizard's Next until Finish closes it (at most 10 presses).</summary>
+    Private Shared Sub NextToFinish(ByVal frmWizard As Form, ByVal strNext As String)
+        For intStep As Integer = 1 To 10
+            If Not frmWizard.Visible OrElse frmWizard.DialogResult <> DialogResult.None Then Exit For
+            Click(frmWizard, strNext)
+        Next
+        ' A wizard that did not finish is hidden.
+        If frmWizard.DialogResult = DialogResult.None Then frmWizard.Visible = False
+    End Sub
+
+    ''' <summary>
+    ''' Runs a ribbon task on a new main window. Each form the job shows is handed once to the step
+    ''' driver named by its class (posted to that form's message loop, so the dialogs it opens are
+    ''' seen in turn); a form with no driver has
+    ''' its texts kept and is hidden, which ends its ShowDialog. Returns the kept texts.
+    ''' </summary>
+    Private Shared Function RunTask(ByVal strTask As String, ByVal objDrivers As Dictionary(Of String, Action(Of Form))) As List(Of String)
+        Dim frmMain As Form = CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.MainForm")), Form)
+        Dim lstShown As New List(Of String)
+        Dim lstDriven As New List(Of Form)
+        frmMain.Show()
+        Dim tmrSteps As New Timer With {.Interval = 300}
+        AddHandler tmrSteps.Tick, Sub()
+                                      For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                          If frmOpen Is frmMain OrElse Not frmOpen.Visible OrElse lstDriven.Contains(frmOpen) OrElse Not frmOpen.Modal Then Continue For
+                                          lstDriven.Add(frmOpen)
+                                          ' A progress dialog runs its job and closes itself.
+                                          If frmOpen.GetType().Name.Contains("Progress") Then Continue For
+                                          If objDrivers.ContainsKey(frmOpen.GetType().Name) Then
+                                              frmOpen.BeginInvoke(objDrivers(frmOpen.GetType().Name), frmOpen)
+                                          Else
+                                              lstShown.Add(frmOpen.GetType().Name & ": " & AllTexts(frmOpen))
+                                              frmOpen.Visible = False
+                                          End If
+                                      Next
+                                  End Sub
+        tmrSteps.Start()
+        Try
+            CObj(frmMain).RunRibbonTask(strTask)
+            For intWait As Integer = 1 To 5
+                Threading.Thread.Sleep(100)
+                Application.DoEvents()
+            Next
+        Finally
+            tmrSteps.Stop()
+            For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot frmMain AndAlso Not lstDriven.Contains(f))
+                lstShown.Add(frmOpen.GetType().Name & ": " & AllTexts(frmOpen))
+            Next
+            For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
+                frmOpen.Dispose()
+            Next
+        End Try
+        Return lstShown
+    End Function
+
+    Private Shared Function AllTexts(ByVal objControl As Control) As String
+        Dim strTexts As String = objControl.Text
+        ' Mono's message box paints its text.
+        If objControl.GetType().Name = "MessageBoxForm" Then strTexts &= CStr(Field(objControl, "msgbox_text"))
+        If TypeOf objControl Is DataGridView Then
+            For Each objRow As DataGridViewRow In CType(objControl, DataGridView).Rows
+                For Each objCell As DataGridViewCell In objRow.Cells
+                    strTexts &= "|" & CStr(objCell.Value & "")
+                Next
+            Next
+        ElseIf TypeOf objControl Is ListView Then
+            For Each objItem As ListViewItem In CType(objControl, ListView).Items
+                For Each objSub As ListViewItem.ListViewSubItem In objItem.SubItems
+                    strTexts &= "|" & objSub.Text
+                Next
+            Next
+        End If
+        For Each objChild As Control In objControl.Controls
+            strTexts &= "|" & AllTexts(objChild)
+        Next
+        Return strTexts
+    End Function
+
+    Private Function ActivityLog() As String
+        Dim strLog As String = Path.Combine(mDataFolder, "Activitylog.log")
+        Return If(File.Exists(strLog), File.ReadAllText(strLog), "")
+    End Function
+
+
+    ''' <summary>The texts of the history window a ribbon task opens (its grid's cells among them).</summary>
+    Private Shared Function HistoryTexts(ByVal strTask As String) As String
+        Return String.Join(vbLf, RunTask(strTask, New Dictionary(Of String, Action(Of Form))).Where(Function(s) s.StartsWith("frm")))
+    End Function
+
+    <Fact>
+    Public Sub GrantAndRevoke_ChoicesReachCollectAndAreLoggedAndShownInTheHistory()
+        Dim objGrant As New Dictionary(Of String, Action(Of Form)) From {
+            {"GrantPermissionWizard", Sub(frmWizard As Form)
+                                          ' The rows as the share and account pickers add them.
+                                          CType(Field(frmWizard, "grdFolders"), DataGridView).Rows.Add(mShare)
+                                          Click(frmWizard, "cmdCancel")
+                                          CType(Field(frmWizard, "grdSelectedAccounts"), DataGridView).Rows.Add("Everyone", "Group")
+                                          Click(frmWizard, "cmdCancel")
+                                          CType(Field(frmWizard, "FolderTree"), TreeView).Nodes(0).Checked = True
+                                          NextToFinish(frmWizard, "cmdCancel")
+                                      End Sub}}
+        Dim objRevoke As New Dictionary(Of String, Action(Of Form)) From {
+            {"RevokePermissionWizard", Sub(frmWizard As Form)
+                                           CType(Field(frmWizard, "FolderModeRadioButton"), RadioButton).Checked = True
+                                           Click(frmWizard, "cmdCancel")
+                                           CType(Field(frmWizard, "SourceGrid"), DataGridView).Rows.Add(mShare, "", "")
+                                           NextToFinish(frmWizard, "cmdCancel")
+                                       End Sub}}
+
+        Dim strGrantSummary As String = String.Join("", RunTask("GrantPermissions", objGrant))
+        Dim strRevokeSummary As String = String.Join("", RunTask("RevokePermissions", objRevoke))
+        Dim strHistory As String = HistoryTexts("PermissionsHistory")
+
+        Assert.Contains("Folders: " & mShare & vbCrLf & "Accounts: Everyone" & vbCrLf & "Permissions: Full Control" & vbCrLf & "Access type: Allow", strGrantSummary)
+        Assert.Contains("Folders: " & mShare, strRevokeSummary)
+        ' Both reached the manager with the folder (revoking all of its accounts) and stopped at the ACL.
+        Dim strLog As String = ActivityLog()
+        Assert.Contains("<Grant permissions>", strLog)
+        Assert.Contains("<Revoke permissions>", strLog)
+        Assert.Equal(2, Regex.Matches(strLog, "Operation is not supported on this platform").Count)
+        Assert.Contains("|<Grant permissions>|", strHistory)
+        Assert.Contains("|Everyone|" & mShare & "|Full Control|Allow|This folder, subfolders and files|", strHistory)
+        Assert.Contains("|<Revoke permissions>|", strHistory)
+    End Sub
+
+    <Fact>
+    Public Sub Copy_TheEvaluationAllowsTenCopyOperations()
+        mGlob.CheckEval(False, "NTFS Security Manager", "")
+        Dim objHelpers As Type = mShell.GetType("NtfsSecurityReports.ReportHelpers")
+        CObj(mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler").GetValue(Nothing)).CheckDb("ViewReport")
+        ' Nine copy operations recorded, as the copy job records each one.
+        For intCopy As Integer = 1 To 9
+            objHelpers.GetMethod("AddCopyPermisssionReport").Invoke(Nothing, {"<Copy Permissions>", New List(Of String) From {mShare}, New List(Of String) From {mShare & "2"}, New ListView, "", New List(Of String), True, New List(Of String)})
+        Next
+        Assert.Contains(RunTask("CopyPermissions", New Dictionary(Of String, Action(Of Form))), Function(s) s.StartsWith("FrmCopyPermissionsWizard:"))
+
+        objHelpers.GetMethod("AddCopyPermisssionReport").Invoke(Nothing, {"<Copy Permissions>", New List(Of String) From {mShare}, New List(Of String) From {mShare & "2"}, New ListView, "", New List(Of String), True, New List(Of String)})
+        Dim lstShown As List(Of String) = RunTask("CopyPermissions", New Dictionary(Of String, Action(Of Form)))
+        Assert.DoesNotContain(lstShown, Function(s) s.StartsWith("FrmCopyPermissionsWizard:"))
+        Assert.Contains(lstShown, Function(s) s.Contains("maximum of 10 copy operations"))
+    End Sub
+
+    ''' <summary>
+    ''' The copy-account wizard: a folder, Everyone's permissions copied to builtin\users. Finish with a
+    ''' template name saves the template and Close leaves without applying it.
+    ''' </summary>
+    Private Function ReplaceWizard(ByVal strTemplate As String) As Dictionary(Of String, Action(Of Form))
+        Return New Dictionary(Of String, Action(Of Form)) From {
+            {"frmReplacePermissionsWizard", Sub(frmWizard As Form)
+                                                Dim objFolders As DataGridView = CType(Field(frmWizard, "PermissionsGrid"), DataGridView)
+                                                objFolders.Rows(objFolders.Rows.Add()).Cells(0).Value = mShare
+                                                Click(frmWizard, "CancelButton")
+                                                CType(Field(frmWizard, "SearchTextBox"), TextBox).Text = "Everyone"
+                                                CType(Field(frmWizard, "AccountsGrid"), DataGridView).Rows.Add("builtin\users", "Group", "")
+                                                Click(frmWizard, "CancelButton")
+                                                CType(Field(frmWizard, "TargetTextBox"), TextBox).Text = strTemplate
+                                                Click(frmWizard, "CancelButton")
+                                                If strTemplate <> "" Then Click(frmWizard, "NextButton")
+                                            End Sub}}
+    End Function
+
+    <Fact>
+    Public Sub Replace_ChoicesReachCollectAndAreShownInTheHistory()
+        Dim objReplace As Dictionary(Of String, Action(Of Form)) = ReplaceWizard("")
+        Dim strSummary As String = String.Join("", RunTask("CopyAccountPermissions", objReplace))
+        Dim strHistory As String = HistoryTexts("PermissionsHistory")
+
+        Assert.Contains("Folders: " & mShare & vbCrLf & "Copy permissions from: Everyone" & vbCrLf & "Copy permissions to: builtin\users", strSummary)
+        Assert.Contains("Copy Permissions From:" & vbCrLf & "   Everyone" & vbCrLf & "Copy Permissions To:" & vbCrLf & "   builtin\users", ActivityLog())
+        Assert.Contains("Operation is not supported on this platform", ActivityLog())
+        Assert.Contains("|<Copy Account permissions>|", strHistory)
+        Assert.Contains("|Copy Permissions From: Everyone -> Copy Permissions To: builtin\users|" & mShare & "|", strHistory)
+    End Sub
+
+    <Fact>
+    Public Sub Templates_ASavedTemplateIsListedByTheTemplatesScreen()
+        Dim objReplace As Dictionary(Of String, Action(Of Form)) = ReplaceWizard("Replace template")
+        RunTask("CopyAccountPermissions", objReplace)
+        Dim strTemplates As String = String.Join("", RunTask("SavedTemplates", New Dictionary(Of String, Action(Of Form))))
+
+        Assert.Contains("|Replace template||Replace|", strTemplates)
+        Assert.DoesNotContain("Copy Account permissions", ActivityLog())
+    End Sub
+
+    <Fact>
+    Public Sub CentralAccessPolicies_TheRecordedRunsAreShownInTheCapHistory()
+        ' The CAP wizards need System.Activities (absent in Mono) and Windows 8/2012; the rows are
+        ' written by what the jobs call after Collect("ApplyCAP"/"RevokeCAPRules").
+        Dim objHelpers As Type = mShell.GetType("NtfsSecurityReports.ReportHelpers")
+        CObj(mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler").GetValue(Nothing)).CheckDb("ViewReport")
+        objHelpers.GetMethod("AddApplyCAPReport").Invoke(Nothing, {"<Apply Central Access Policy>", New List(Of String) From {mShare}, "Finance Policy", "", New List(Of String) From {"Apply to sub-folders"}, False, New List(Of String) From {"Operation is not supported on this platform."}})
+        objHelpers.GetMethod("AddRevokeCAPReport").Invoke(Nothing, {"<Revoke Central Access Policy>", New List(Of String) From {mShare}, "Finance Policy", "", New List(Of String), True, New List(Of String)})
+
+        Dim strHistory As String = HistoryTexts("CAPHistory")
+        Assert.Contains("|<Apply Central Access Policy>|", strHistory)
+        Assert.Contains("|" & mShare & "|Finance Policy|Apply to sub-folders.|Task completed with the following errors." & vbCrLf & "Errors: Operation is not supported on this platform.|<Revoke Central Access Policy>|", strHistory)
+    End Sub
+
+    <Fact>
+    Public Sub SharePermissions_TheSharesAccountsAndRuleAreStoredForTheEvaluator()
+        Dim strShare As String = "\\" & Environment.MachineName & "\Share"
+        Dim objShare As New Dictionary(Of String, Action(Of Form)) From {
+            {"frmManageSharePermissionWizard", Sub(frmWizard As Form)
+                                                   Dim objShares As DataGridView = CType(Field(frmWizard, "_shareFoldersGrid"), DataGridView)
+                                                   objShares.Rows(objShares.Rows.Add(strShare)).Tag = Environment.UserDomainName
+                                                   Click(frmWizard, "cmdNext")
+                                                   CType(Field(frmWizard, "_modifyRadio"), RadioButton).Checked = True
+                                                   CType(Field(frmWizard, "_selectedFoldersGrid"), DataGridView).Rows.Add("Everyone", "Group", "")
+                                                   CType(Field(frmWizard, "_inheritanceComboBox"), ComboBox).SelectedItem = "Allow"
+                                                   CType(Field(frmWizard, "_appliesToComboBox"), ComboBox).SelectedItem = "Read"
+                                                   CType(Field(frmWizard, "_domainComboBox"), ComboBox).SelectedIndex = 2
+                                                   NextToFinish(frmWizard, "cmdNext")
+                                               End Sub}}
+        RunTask("ManageSharePermissions", objShare)
+
+        ' The job as 011's evaluator (started next by the main window) reads it.
+        Dim objDatabase As Type = GetType(NTFS_Permission_Evaluator.FrmPermission).Assembly.GetType("NtfsShareEvaluator.SharePermissionDatabase")
+        Dim objArgs As Object() = {New List(Of ACE_Information), Nothing}
+        objDatabase.GetMethod("ReadSpecifiedSharesFromDB").Invoke(Nothing, objArgs)
+        Assert.Equal("Add New Accounts", objArgs(1))
+        Assert.Equal(strShare, Assert.Single(CType(objArgs(0), List(Of ACE_Information))).SharePath)
+        ' The account to add (its domain and the share's local path come from the share's WMI data, absent here).
+        Dim cn As Object = CreateObject("ADODB.Connection")
+        Assert.True(mGlob.OpenConnection(cn, mGlob.CurrentPath("SharePermissionManager.dat", True)))
+        Dim rs As Object = cn.Execute("Select * from [tblAddedAccountsList]")
+        Assert.Equal({strShare, "Everyone", "Read", "Allow"}, {rs("Share Path").Value, rs("Account Name").Value, rs("Permissions").Value, rs("Access Type").Value})
+        mGlob.CloseConnection(cn)
+    End Sub
+
+    <Fact>
+    Public Sub ManagerPowerSearch_TheSearchIsSavedListedAndOpenedInTheViewer()
+        Dim objSearch As New Dictionary(Of String, Action(Of Form)) From {
+            {"frmManagerPowerSearchWizard", Sub(frmWizard As Form)
+                                                ' What Add does with a typed path once it is found valid.
+                                                Run(frmWizard, "AddSharedFolderRow", Field(frmWizard, "ResultsGrid"), mShare, Field(frmWizard, "_sharedFolderCollection"), "")
+                                                Run(frmWizard, "UpdateControlStates")
+                                                For intStep As Integer = 1 To 3
+                                                    Click(frmWizard, "cmdCancel")
+                                                Next
+                                                CType(Field(frmWizard, "SearchEndTextBox"), TextBox).Text = "Manager search"
+                                                NextToFinish(frmWizard, "cmdCancel")
+                                            End Sub}}
+        Dim strViewer As String = String.Join("", RunTask("ManagerDACLPowerSearch", objSearch))
+        Dim strSaved As String = String.Join("", RunTask("ManagerSavedPowerSearch", New Dictionary(Of String, Action(Of Form))))
+
+        Assert.Contains("frmManagerPowerSearchReports: Power Search Reports - Manager search|", strViewer)
+        Assert.Contains("|Manager search|", strSaved)
+    End Sub
+
+    <Fact>
+    Public Sub Revoke_TheOrphanedSidScreenScansTheChosenFoldersAcls()
+        Dim objRevoke As New Dictionary(Of String, Action(Of Form)) From {
+            {"RevokePermissionWizard", Sub(frmWizard As Form)
+                                           CType(Field(frmWizard, "AccountModeRadioButton"), RadioButton).Checked = True
+                                           Click(frmWizard, "cmdCancel")
+                                           CType(Field(frmWizard, "SourceGrid"), DataGridView).Rows.Add(mShare, "", "")
+                                           Click(frmWizard, "cmdCancel")
+                                           CType(Field(frmWizard, "ScheduleRadioButton"), RadioButton).Checked = True
+                                           Click(frmWizard, "ImportButton")
+                                           frmWizard.Visible = False
+                                       End Sub}}
+        Dim lstShown As List(Of String) = RunTask("RevokePermissions", objRevoke)
+
+        Assert.Contains(lstShown, Function(s) s.StartsWith("frmOrphanedSID:") AndAlso s.EndsWith("No data found"))
+        Assert.Contains("frmOrphanedSID-GetOrphanedSID" & vbTab & "5" & vbTab & "Operation is not supported on this platform.", File.ReadAllText(Path.Combine(mDataFolder, "PelveraNTFSSecurityManagementSuiteErrorLog.Log")))
+    End Sub
+
+End Class
