@@ -26,7 +26,7 @@ Public Class frmSearchEvents
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.Controls.Add(New Label With {.Left = 10, .Top = 15, .Width = 115, .Text = "Report Name:"})
-        Me.Controls.Add(New Label With {.Left = 10, .Top = 45, .Width = 115, .Text = "Host Names (|):"})
+        Me.Controls.Add(New Label With {.Left = 10, .Top = 45, .Width = 115, .Text = "Host;Domain (|):"})
         Me.Controls.Add(New Label With {.Left = 10, .Top = 75, .Width = 115, .Text = "Event IDs (,):"})
         Me.Controls.Add(New Label With {.Left = 10, .Top = 131, .Width = 115, .Text = "From / To Date:"})
         Me.Controls.AddRange(New Control() {TemplateCombo, HostNamesText, EventIDsText, EntireDBCheck, FromDatePicker, ToDatePicker, OKActionButton, CancelActionButton})
