@@ -29,25 +29,12 @@ Public Class ChangeAuditorJobsTests
 
     <Fact>
     Public Sub AccessShareReportMovesTheChosenHostsListenerRowsThatPassTheQuickFilter()
-        ' As at the program's start, My.Forms is made before the shell's other types are touched.
-        mShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
-        ' The listener tables (the analyser's) and the report tables (the event search's).
-        Dim objAudit As New NTFSChangeAuditorAnalyser.Audit()
-        Assert.True(objAudit.CheckForMDB("ChangeAuditor.dat"))
-        objAudit.StartListeningForEvents()
-        Dim strDatabase As String = mGlob.CurrentPath("ChangeAuditor.dat", True)
-        Dim objSearch As Object = Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.ReportSearchControl"), True)
-        objSearch.GetType().GetProperty("MDBFullPath").SetValue(objSearch, strDatabase)
-        objSearch.GetType().GetMethod("CheckAndCreateDumpTables", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(objSearch, Nothing)
+        Dim strDatabase As String = NewListenerDatabase()
+        ' The report tables are the event search's.
+        NewReportSearch(strDatabase, Nothing)
 
         ' Three shares accessed, as the listener records them.
-        Dim objConnection As Object = CreateObject("ADODB.Connection")
-        Assert.True(mGlob.OpenConnection(objConnection, strDatabase))
-        For Each strRow As String In {"HOST1|alice", "HOST1|bob", "HOST2|alice"}
-            Dim arrRow() As String = strRow.Split("|"c)
-            objConnection.Execute(String.Format("INSERT INTO [NTFS_Listener_Share_Events] ([Host Name], [Domain Name], [ReportGenerated Date], [Change made by], [Change made on], [Share Name], [Local Path], [Object Type], [Change Type], [Client Address], [Property Name], [Old Value], [New Value], [Source], [Category], [Event ID], [Computer], [Description]) " &
-                                                "VALUES ('{0}', 'DOMAIN1', #12/01/2026 10:00:00#, '{1}', #12/01/2026 10:00:00#, '\\{0}\Docs', 'C:\Docs', 'File', 'Accessed', '10.0.0.5', '-', '-', '-', 'Security', 'File Share', '5140', '{0}', 'A network share object was accessed.')", arrRow(0), arrRow(1)), , 128)
-        Next
+        Dim objConnection As Object = AddShareEvents(strDatabase, {"HOST1|alice|5140|12/01/2026", "HOST1|bob|5140|12/01/2026", "HOST2|alice|5140|12/01/2026"})
 
         ' The Access Share report of HOST1 with the quick filter [Change made by] = alice, as the
         ' report window hands them to the status updater. Reading the report table back into the
@@ -70,6 +57,54 @@ Public Class ChangeAuditorJobsTests
         Assert.Equal({"HOST1|bob", "HOST2|alice"}, ReadRows(objConnection, "NTFS_Listener_Share_Events"))
         objConnection.Close()
     End Sub
+
+    <Fact>
+    Public Sub EventSearchMovesTheChosenHostsEventsOfTheDateRangeIntoTheReportTables()
+        Dim strDatabase As String = NewListenerDatabase()
+        Dim objConnection As Object = AddShareEvents(strDatabase, {"HOST1|alice|5140|12/01/2026", "HOST1|bob|5142|12/01/2026", "HOST1|carol|5143|12/01/2026", "HOST1|dave|5140|11/20/2026", "HOST2|alice|5140|12/01/2026"})
+
+        ' A New Search for HOST1's accessed and added shares of two days, as the search window
+        ' hands it on; the search runs these steps, then reads the report tables into its grid
+        ' through OleDb (absent here).
+        Dim objSearch As Object = NewReportSearch(strDatabase, New SearchEventsSettings With {.ReportName = "HOST1 shares", .HostNames = "HOST1;DOMAIN1", .EventIDs = "5140,5142", .SelectEntireDB = False, .StartDate = #11/30/2026#, .ToDate = #12/01/2026#})
+        objSearch.GetType().GetMethod("CreateHandle", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(objSearch, Nothing)
+        objSearch.CheckandMoveData()
+
+        Assert.Equal({"HOST1|alice", "HOST1|bob"}, ReadRows(objConnection, "NTFS_Share_Events_Dumps"))
+        Assert.Equal({"HOST1|carol", "HOST1|dave", "HOST2|alice"}, ReadRows(objConnection, "NTFS_Listener_Share_Events"))
+        objConnection.Close()
+    End Sub
+
+    ' The listener tables (the analyser's) in the data folder's ChangeAuditor.dat.
+    Private Shared Function NewListenerDatabase() As String
+        ' As at the program's start, My.Forms is made before the shell's other types are touched.
+        mShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        Dim objAudit As New NTFSChangeAuditorAnalyser.Audit()
+        Assert.True(objAudit.CheckForMDB("ChangeAuditor.dat"))
+        objAudit.StartListeningForEvents()
+        Return mGlob.CurrentPath("ChangeAuditor.dat", True)
+    End Function
+
+    ' The event search on the database, with the report tables it creates.
+    Private Shared Function NewReportSearch(ByVal strDatabase As String, ByVal objSettings As SearchEventsSettings) As Object
+        Dim objSearch As Object = Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.ReportSearchControl"), True)
+        objSearch.GetType().GetProperty("MDBFullPath").SetValue(objSearch, strDatabase)
+        objSearch.GetType().GetProperty("SearchSettingsObject").SetValue(objSearch, objSettings)
+        objSearch.GetType().GetMethod("CheckAndCreateDumpTables", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(objSearch, Nothing)
+        Return objSearch
+    End Function
+
+    ' Share events ("host|user|event ID|date"), as the listener records them.
+    Private Shared Function AddShareEvents(ByVal strDatabase As String, ByVal arrRows() As String) As Object
+        Dim objConnection As Object = CreateObject("ADODB.Connection")
+        Assert.True(mGlob.OpenConnection(objConnection, strDatabase))
+        For Each strRow As String In arrRows
+            Dim arrRow() As String = strRow.Split("|"c)
+            objConnection.Execute(String.Format("INSERT INTO [NTFS_Listener_Share_Events] ([Host Name], [Domain Name], [ReportGenerated Date], [Change made by], [Change made on], [Share Name], [Local Path], [Object Type], [Change Type], [Client Address], [Property Name], [Old Value], [New Value], [Source], [Category], [Event ID], [Computer], [Description]) " &
+                                                "VALUES ('{0}', 'DOMAIN1', #{3} 10:00:00#, '{1}', #{3} 10:00:00#, '\\{0}\Docs', 'C:\Docs', 'File', 'Accessed', '10.0.0.5', '-', '-', '-', 'Security', 'File Share', '{2}', '{0}', 'A network share object was accessed.')", arrRow(0), arrRow(1), arrRow(2), arrRow(3)), , 128)
+        Next
+        Return objConnection
+    End Function
 
     Private Shared Function ReadRows(ByVal objConnection As Object, ByVal strTable As String) As String()
         Dim lstRows As New List(Of String)
