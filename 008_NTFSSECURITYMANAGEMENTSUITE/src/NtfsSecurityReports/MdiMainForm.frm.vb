@@ -28,6 +28,7 @@ Partial Class MainForm
         Dim D_Ahandler As Object = New NTFSAuditorManager.DataHandler
         D_Ahandler.Copy(GObj_DataHandler)
 
+        frmScheduleTask.gScheduleDataHandler = GObj_DataHandler
         frmScheduleTask.ShowDialog()
         frmScheduleTask = Nothing
 
@@ -372,7 +373,7 @@ Partial Class MainForm
     End Sub
 
     Public Sub MnuPopupPowerExport_Click(eventSender As Object, eventArgs As EventArgs) Handles MnuPopupPowerExport.Click
-        frmScheduleTask.ShowDialog()
+        ShowScheduleAndCopy()
     End Sub
 
     Public Sub MnuPopupPreview_Click(eventSender As Object, eventArgs As EventArgs)

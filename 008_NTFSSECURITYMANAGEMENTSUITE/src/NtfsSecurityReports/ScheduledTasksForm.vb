@@ -29,6 +29,8 @@ Friend Class frmScheduleTask
     Private sFixedDemographiText As String
     Public mb_RefreshGrid As Boolean
     Public mb_RefreshTree As Boolean
+    ''' <summary>The data handler whose Schedule database the list reads: the manager's, or the auditor's (Power Export) when the auditor's Scheduled Tasks open it.</summary>
+    Public gScheduleDataHandler As Object = StartupModule.Gobj_Manager_DataHandler
 
 
     Public Sub New()
@@ -197,11 +199,11 @@ ErrHandler:
         If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             dbObj = CreateObject("ADODB.Connection")
             rst = CreateObject("ADODB.Recordset")
-            ReportHelpers.OpenConnection(dbObj, StartupModule.Gobj_Manager_DataHandler.DbName("Schedule"))
+            ReportHelpers.OpenConnection(dbObj, gScheduleDataHandler.DbName("Schedule"))
             ReportHelpers.OpenRecordSet(rst, "Select * From tblScheduleMain", dbObj, ReportHelpers.CursorTypes.adOpenDynamic, ReportHelpers.LockTypes.adLockPessimistic)
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
-            If ReportHelpers.OpenDBConnectionEx(dbObj, StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Schedule")) = True Then
-                strTableResName = StartupModule.Gobj_Manager_DataHandler.GetTableResName("Schedule")
+            If ReportHelpers.OpenDBConnectionEx(dbObj, gScheduleDataHandler.SingleSQLDbName("Schedule")) = True Then
+                strTableResName = gScheduleDataHandler.GetTableResName("Schedule")
                 mGlob.OpenRecordsetEx(dbObj, rst, "Select * From [" & ADConnectionManager.GetSQLTablesName & strTableResName & "tblScheduleMain]")
             End If
         End If
@@ -217,9 +219,9 @@ ErrHandler:
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Only tblScheduleMain, tblManagerScheduledReports and tblSchedules are pruned
                     ' here. DeleteScheduledTask clears the full set of per-task tables.
-                    ReportHelpers.DeleteTableRows("tblScheduleMain", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(rst("TaskName")))
-                    ReportHelpers.DeleteTableRows("tblManagerScheduledReports", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(rst("TaskName")))
-                    ReportHelpers.DeleteTableRows("tblSchedules", mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(rst("TaskName").Value))
+                    ReportHelpers.DeleteTableRows("tblScheduleMain", gScheduleDataHandler.DbName("Schedule"), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(rst("TaskName")))
+                    ReportHelpers.DeleteTableRows("tblManagerScheduledReports", gScheduleDataHandler.DbName("Schedule"), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(rst("TaskName")))
+                    ReportHelpers.DeleteTableRows("tblSchedules", gScheduleDataHandler.DbName("Schedule"), "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(rst("TaskName").Value))
                 ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ' The SQL Server branch deletes from the "Info"-prefixed tables in
                     ' GetSQLDBName, not from the table-res-name tables that the read above used.
@@ -292,11 +294,11 @@ ErrHandler:
         If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             dbObj = CreateObject("ADODB.Connection")
             Schedule = CreateObject("ADODB.Recordset")
-            ReportHelpers.OpenConnection(dbObj, StartupModule.Gobj_Manager_DataHandler.DbName("Schedule"))
+            ReportHelpers.OpenConnection(dbObj, gScheduleDataHandler.DbName("Schedule"))
             ReportHelpers.OpenRecordSet(Schedule, "Select * From tblScheduleMain", dbObj, ReportHelpers.CursorTypes.adOpenDynamic, ReportHelpers.LockTypes.adLockPessimistic)
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
-            If ReportHelpers.OpenDBConnectionEx(dbObj, StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Schedule")) = True Then
-                strTableResName = StartupModule.Gobj_Manager_DataHandler.GetTableResName("Schedule")
+            If ReportHelpers.OpenDBConnectionEx(dbObj, gScheduleDataHandler.SingleSQLDbName("Schedule")) = True Then
+                strTableResName = gScheduleDataHandler.GetTableResName("Schedule")
                 mGlob.OpenRecordsetEx(dbObj, Schedule, "Select * From [" & ADConnectionManager.GetSQLTablesName & strTableResName & "tblScheduleMain]")
             End If
         End If
