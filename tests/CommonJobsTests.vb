@@ -184,10 +184,10 @@ Public Class CommonJobsTests
         Assert.Equal({"True", "/srv/reports", "CSV", "True", "admin@example.test"}, {CStr(objLoaded.ExportReport), objLoaded.ExportPath, objLoaded.ExportFormat, CStr(objLoaded.EmailReport), objLoaded.SentAddress})
     End Sub
 
-    ''' <summary>The scheduled tasks' database of the list (the manager's, NTFSManagerInfo.src).</summary>
-    Private Shared Function OpenScheduleDatabase() As Object
+    ''' <summary>The scheduled tasks' database of the list (the manager's, NTFSManagerInfo.src, or the auditor's, NTFSSAInfo.src).</summary>
+    Private Shared Function OpenScheduleDatabase(Optional ByVal strHandler As String = "Gobj_Manager_DataHandler") As Object
         Dim objConn As Object = Nothing
-        Dim objManager As Object = mShell.GetType("NtfsSecurityReports.StartupModule").GetField("Gobj_Manager_DataHandler", ANY).GetValue(Nothing)
+        Dim objManager As Object = mShell.GetType("NtfsSecurityReports.StartupModule").GetField(strHandler, ANY).GetValue(Nothing)
         Assert.True(mGlob.OpenConnection(objConn, objManager.DbName("Schedule")))
         Return objConn
     End Function
@@ -216,6 +216,31 @@ Public Class CommonJobsTests
         objConn = OpenScheduleDatabase()
         objRs = objConn.Execute("SELECT [TaskName] FROM [tblScheduleMain]")
         Assert.True(objRs.EOF)
+        objConn.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ScheduledTasks_TheAuditorsListReadsTheTasksPowerExportSaved()
+        ' Power Export's Finish registers a new task in the auditor's database (NTFSSAInfo.src).
+        Dim frmWizard As Form = CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.ReportWizardForm")), Form)
+        CObj(frmWizard).gTaskSettings = NewTask("Create", "Weekly shares")
+        frmWizard.GetType().GetMethod("RegisterNewTask", ANY).Invoke(frmWizard, {"Weekly shares", False})
+        frmWizard.Dispose()
+        Const TASK_ROW As String = "SELECT [TaskName] FROM [tblScheduleMain] WHERE [TaskName] = 'Weekly shares'"
+        Dim objConn As Object = OpenScheduleDatabase("GObj_DataHandler")
+        Assert.False(objConn.Execute(TASK_ROW).EOF)
+        objConn.Close()
+
+        ' The auditor's Scheduled Tasks read it; with no Task Scheduler here its job is not found,
+        ' so the list drops it from that database as it does the manager's.
+        RunJob(Sub(frmMain) CObj(frmMain).RunRibbonTask("ScheduledTasks"), "frmScheduleTask",
+               Sub(frmTasks)
+                   GetType(Form).GetMethod("OnActivated", ANY).Invoke(frmTasks, {EventArgs.Empty})
+                   frmTasks.Close()
+               End Sub)
+
+        objConn = OpenScheduleDatabase("GObj_DataHandler")
+        Assert.True(objConn.Execute(TASK_ROW).EOF)
         objConn.Close()
     End Sub
 
