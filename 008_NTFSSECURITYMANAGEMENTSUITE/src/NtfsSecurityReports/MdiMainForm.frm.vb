@@ -369,7 +369,7 @@ Partial Class MainForm
     End Sub
 
     Public Sub MnuPopupFilter_Click(eventSender As Object, eventArgs As EventArgs) Handles MnuPopupFilter.Click
-
+        MnuToolFilter_Click(eventSender, eventArgs)
     End Sub
 
     Public Sub MnuPopupPowerExport_Click(eventSender As Object, eventArgs As EventArgs) Handles MnuPopupPowerExport.Click
