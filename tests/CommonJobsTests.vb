@@ -42,11 +42,11 @@ Public Class CommonJobsTests
     ''' <summary>
     ''' Makes the main window, then runs the job: drive is called once on the first form of the
     ''' given type the job shows (from inside its message loop); every other form shown (message
-    ''' boxes) is hidden, which ends its ShowDialog.
+    ''' boxes) is hidden, which ends its ShowDialog; report windows inside the main window stay.
     ''' </summary>
-    Private Shared Function RunJob(ByVal openJob As Action(Of Form), ByVal strFormType As String, ByVal drive As Action(Of Form)) As Form
-        mShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
-        Dim frmMain As Form = CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.MainForm")), Form)
+    Private Shared Function RunJob(ByVal openJob As Action(Of Form), ByVal strFormType As String, ByVal drive As Action(Of Form), Optional ByVal blnDefaultInstance As Boolean = False) As Form
+        Dim objForms As Object = mShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        Dim frmMain As Form = If(blnDefaultInstance, CType(Field(objForms, "MainForm"), Form), CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.MainForm")), Form))
         frmMain.Show()
         Dim blnDriven As Boolean = False
         Dim tmrDrive As New Timer With {.Interval = 300}
@@ -56,7 +56,7 @@ Public Class CommonJobsTests
                                           If Not blnDriven AndAlso frmOpen.GetType().Name = strFormType Then
                                               blnDriven = True
                                               drive(frmOpen)
-                                          ElseIf frmOpen.GetType().Name <> strFormType Then
+                                          ElseIf frmOpen.GetType().Name <> strFormType AndAlso frmOpen.MdiParent Is Nothing Then
                                               frmOpen.Visible = False
                                           End If
                                       Next
@@ -141,6 +141,59 @@ Public Class CommonJobsTests
         Assert.Contains("Account Name", strText)
         Assert.Contains("user10", strText)
         Assert.DoesNotContain("user11", strText)
+    End Sub
+
+    ''' <summary>A domain report window as the filter reads it: its tree (the domain chosen) and grid.</summary>
+    Public Class DomainWindow
+        Inherits Form
+        Public tvwEnterprise As New TreeView With {.Dock = DockStyle.Left, .HideSelection = False}
+        Public Grd1 As New DataGridView With {.Dock = DockStyle.Fill}
+    End Class
+
+    <Fact>
+    Public Sub Filter_AppliedToReportData()
+        ' A domain's trusts report (Domains-Trust) over rows made for the run.
+        Dim objHandler As Object = mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler", ANY).GetValue(Nothing)
+        objHandler.GStr_Resource = "Domains"
+        objHandler.GStr_Tab = "Domains-Trust"
+        objHandler.GStr_Domain = "test.local"
+        objHandler.GStr_Host = ""
+        objHandler.CheckDb("Domains")
+        Dim objConn As Object = Nothing
+        Assert.True(mGlob.OpenConnection(objConn, objHandler.DbName("Domains")))
+        objConn.Execute("CREATE TABLE [tblTrust] ([Domain Name] Text(255), [Domain Names] Text(255), [Trusted] Text(10), [Trusting] Text(10))")
+        objConn.Execute("INSERT INTO [tblTrust] VALUES ('test.local', 'corp.local', 'Yes', 'No')")
+        objConn.Execute("INSERT INTO [tblTrust] VALUES ('test.local', 'lab.local', 'No', 'Yes')")
+        objConn.Close()
+
+        ' The grid menu's Filter on the report window: [Trusted] = 'Yes'.
+        RunJob(Sub(frmMain)
+                   Dim frmWindow As New DomainWindow With {.MdiParent = frmMain}
+                   frmWindow.Controls.AddRange({frmWindow.Grd1, frmWindow.tvwEnterprise})
+                   frmWindow.Show()
+                   frmWindow.tvwEnterprise.SelectedNode = frmWindow.tvwEnterprise.Nodes.Add("test.local")
+                   frmMain.GetType().GetMethod("MnuPopupFilter_Click", ANY).Invoke(frmMain, {Nothing, EventArgs.Empty})
+               End Sub, "FilterForm",
+               Sub(frmFilter)
+                   GetType(Form).GetMethod("OnActivated", ANY).Invoke(frmFilter, {EventArgs.Empty})
+                   Field(frmFilter, "cbField").SelectedIndex = 1 ' [Trusted]
+                   Field(frmFilter, "cbValues").SelectedItem = "Yes"
+                   Field(frmFilter, "cbnAdd0").PerformClick()
+                   Field(frmFilter, "OkButton").PerformClick()
+               End Sub, True)
+
+        ' The report's query now carries the saved filter.
+        Dim objDomain As Object = Shell("ReportHelpers", "CreateObjectForARKManager", "Domain")
+        objDomain.GObj_DataHandler = objHandler
+        Dim lstRows As New List(Of String)
+        Assert.True(mGlob.OpenConnection(objConn, objHandler.DbName("Domains")))
+        Dim objRs As Object = objConn.Execute(objDomain.Query)
+        Do While Not objRs.EOF
+            lstRows.Add(objRs.Fields(0).Value)
+            objRs.MoveNext()
+        Loop
+        objConn.Close()
+        Assert.Equal({"corp.local"}, lstRows)
     End Sub
 
     ''' <summary>A Power Export task (standard) of the program's own TaskSettings.</summary>
