@@ -150,9 +150,8 @@ Public Class CommonJobsTests
         Public Grd1 As New DataGridView With {.Dock = DockStyle.Fill}
     End Class
 
-    <Fact>
-    Public Sub Filter_AppliedToReportData()
-        ' A domain's trusts report (Domains-Trust) over rows made for the run.
+    ''' <summary>A domain's trusts report (Domains-Trust) over rows made for the run; returns the data handler.</summary>
+    Private Shared Function TrustsReport() As Object
         Dim objHandler As Object = mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler", ANY).GetValue(Nothing)
         objHandler.GStr_Resource = "Domains"
         objHandler.GStr_Tab = "Domains-Trust"
@@ -165,13 +164,24 @@ Public Class CommonJobsTests
         objConn.Execute("INSERT INTO [tblTrust] VALUES ('test.local', 'corp.local', 'Yes', 'No')")
         objConn.Execute("INSERT INTO [tblTrust] VALUES ('test.local', 'lab.local', 'No', 'Yes')")
         objConn.Close()
+        Return objHandler
+    End Function
+
+    ''' <summary>The report window inside the main window, its domain chosen in its tree.</summary>
+    Private Shared Sub OpenReportWindow(ByVal frmMain As Form)
+        Dim frmWindow As New DomainWindow With {.MdiParent = frmMain}
+        frmWindow.Controls.AddRange({frmWindow.Grd1, frmWindow.tvwEnterprise})
+        frmWindow.Show()
+        frmWindow.tvwEnterprise.SelectedNode = frmWindow.tvwEnterprise.Nodes.Add("test.local")
+    End Sub
+
+    <Fact>
+    Public Sub Filter_AppliedToReportData()
+        Dim objHandler As Object = TrustsReport()
 
         ' The grid menu's Filter on the report window: [Trusted] = 'Yes'.
         RunJob(Sub(frmMain)
-                   Dim frmWindow As New DomainWindow With {.MdiParent = frmMain}
-                   frmWindow.Controls.AddRange({frmWindow.Grd1, frmWindow.tvwEnterprise})
-                   frmWindow.Show()
-                   frmWindow.tvwEnterprise.SelectedNode = frmWindow.tvwEnterprise.Nodes.Add("test.local")
+                   OpenReportWindow(frmMain)
                    frmMain.GetType().GetMethod("MnuPopupFilter_Click", ANY).Invoke(frmMain, {Nothing, EventArgs.Empty})
                End Sub, "FilterForm",
                Sub(frmFilter)
@@ -186,6 +196,7 @@ Public Class CommonJobsTests
         Dim objDomain As Object = Shell("ReportHelpers", "CreateObjectForARKManager", "Domain")
         objDomain.GObj_DataHandler = objHandler
         Dim lstRows As New List(Of String)
+        Dim objConn As Object = Nothing
         Assert.True(mGlob.OpenConnection(objConn, objHandler.DbName("Domains")))
         Dim objRs As Object = objConn.Execute(objDomain.Query)
         Do While Not objRs.EOF
@@ -194,6 +205,35 @@ Public Class CommonJobsTests
         Loop
         objConn.Close()
         Assert.Equal({"corp.local"}, lstRows)
+    End Sub
+
+    <Fact>
+    Public Sub ColumnView_IsStoredAndReadBack()
+        Dim objHandler As Object = TrustsReport()
+
+        ' The column view of the report window: [Trusting] taken off; then opened again.
+        Dim lstShown As New List(Of String)
+        For Each blnReadBack As Boolean In {False, True}
+            RunJob(Sub(frmMain)
+                       OpenReportWindow(frmMain)
+                       CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.CustomViewForm")), Form).ShowDialog(frmMain)
+                   End Sub, "CustomViewForm",
+                   Sub(frmView)
+                       Dim lstFields As CheckedListBox = Field(frmView, "LstFields")
+                       If blnReadBack Then
+                           lstShown.AddRange(lstFields.CheckedItems.Cast(Of String))
+                           frmView.Close()
+                       Else
+                           lstFields.SetItemChecked(lstFields.Items.IndexOf("Trusting"), False)
+                           Field(frmView, "CmdOk").PerformClick()
+                       End If
+                   End Sub, True)
+        Next
+
+        Assert.Equal({"Trusted"}, lstShown)
+        Dim objDomain As Object = Shell("ReportHelpers", "CreateObjectForARKManager", "Domain")
+        objDomain.GObj_DataHandler = objHandler
+        Assert.StartsWith("Select  [Domain Names], [Trusted] From tblTrust", objDomain.Query)
     End Sub
 
     ''' <summary>A Power Export task (standard) of the program's own TaskSettings.</summary>
