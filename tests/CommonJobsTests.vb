@@ -42,11 +42,11 @@ Public Class CommonJobsTests
     ''' <summary>
     ''' Makes the main window, then runs the job: drive is called once on the first form of the
     ''' given type the job shows (from inside its message loop); every other form shown (message
-    ''' boxes) is hidden, which ends its ShowDialog.
+    ''' boxes) is hidden, which ends its ShowDialog; report windows inside the main window stay.
     ''' </summary>
-    Private Shared Function RunJob(ByVal openJob As Action(Of Form), ByVal strFormType As String, ByVal drive As Action(Of Form)) As Form
-        mShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
-        Dim frmMain As Form = CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.MainForm")), Form)
+    Private Shared Function RunJob(ByVal openJob As Action(Of Form), ByVal strFormType As String, ByVal drive As Action(Of Form), Optional ByVal blnDefaultInstance As Boolean = False) As Form
+        Dim objForms As Object = mShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        Dim frmMain As Form = If(blnDefaultInstance, CType(Field(objForms, "MainForm"), Form), CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.MainForm")), Form))
         frmMain.Show()
         Dim blnDriven As Boolean = False
         Dim tmrDrive As New Timer With {.Interval = 300}
@@ -56,7 +56,7 @@ Public Class CommonJobsTests
                                           If Not blnDriven AndAlso frmOpen.GetType().Name = strFormType Then
                                               blnDriven = True
                                               drive(frmOpen)
-                                          ElseIf frmOpen.GetType().Name <> strFormType Then
+                                          ElseIf frmOpen.GetType().Name <> strFormType AndAlso frmOpen.MdiParent Is Nothing Then
                                               frmOpen.Visible = False
                                           End If
                                       Next
@@ -143,6 +143,99 @@ Public Class CommonJobsTests
         Assert.DoesNotContain("user11", strText)
     End Sub
 
+    ''' <summary>A domain report window as the filter reads it: its tree (the domain chosen) and grid.</summary>
+    Public Class DomainWindow
+        Inherits Form
+        Public tvwEnterprise As New TreeView With {.Dock = DockStyle.Left, .HideSelection = False}
+        Public Grd1 As New DataGridView With {.Dock = DockStyle.Fill}
+    End Class
+
+    ''' <summary>A domain's trusts report (Domains-Trust) over rows made for the run; returns the data handler.</summary>
+    Private Shared Function TrustsReport() As Object
+        Dim objHandler As Object = mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler", ANY).GetValue(Nothing)
+        objHandler.GStr_Resource = "Domains"
+        objHandler.GStr_Tab = "Domains-Trust"
+        objHandler.GStr_Domain = "test.local"
+        objHandler.GStr_Host = ""
+        objHandler.CheckDb("Domains")
+        Dim objConn As Object = Nothing
+        Assert.True(mGlob.OpenConnection(objConn, objHandler.DbName("Domains")))
+        objConn.Execute("CREATE TABLE [tblTrust] ([Domain Name] Text(255), [Domain Names] Text(255), [Trusted] Text(10), [Trusting] Text(10))")
+        objConn.Execute("INSERT INTO [tblTrust] VALUES ('test.local', 'corp.local', 'Yes', 'No')")
+        objConn.Execute("INSERT INTO [tblTrust] VALUES ('test.local', 'lab.local', 'No', 'Yes')")
+        objConn.Close()
+        Return objHandler
+    End Function
+
+    ''' <summary>The report window inside the main window, its domain chosen in its tree.</summary>
+    Private Shared Sub OpenReportWindow(ByVal frmMain As Form)
+        Dim frmWindow As New DomainWindow With {.MdiParent = frmMain}
+        frmWindow.Controls.AddRange({frmWindow.Grd1, frmWindow.tvwEnterprise})
+        frmWindow.Show()
+        frmWindow.tvwEnterprise.SelectedNode = frmWindow.tvwEnterprise.Nodes.Add("test.local")
+    End Sub
+
+    <Fact>
+    Public Sub Filter_AppliedToReportData()
+        Dim objHandler As Object = TrustsReport()
+
+        ' The grid menu's Filter on the report window: [Trusted] = 'Yes'.
+        RunJob(Sub(frmMain)
+                   OpenReportWindow(frmMain)
+                   frmMain.GetType().GetMethod("MnuPopupFilter_Click", ANY).Invoke(frmMain, {Nothing, EventArgs.Empty})
+               End Sub, "FilterForm",
+               Sub(frmFilter)
+                   GetType(Form).GetMethod("OnActivated", ANY).Invoke(frmFilter, {EventArgs.Empty})
+                   Field(frmFilter, "cbField").SelectedIndex = 1 ' [Trusted]
+                   Field(frmFilter, "cbValues").SelectedItem = "Yes"
+                   Field(frmFilter, "cbnAdd0").PerformClick()
+                   Field(frmFilter, "OkButton").PerformClick()
+               End Sub, True)
+
+        ' The report's query now carries the saved filter.
+        Dim objDomain As Object = Shell("ReportHelpers", "CreateObjectForARKManager", "Domain")
+        objDomain.GObj_DataHandler = objHandler
+        Dim lstRows As New List(Of String)
+        Dim objConn As Object = Nothing
+        Assert.True(mGlob.OpenConnection(objConn, objHandler.DbName("Domains")))
+        Dim objRs As Object = objConn.Execute(objDomain.Query)
+        Do While Not objRs.EOF
+            lstRows.Add(objRs.Fields(0).Value)
+            objRs.MoveNext()
+        Loop
+        objConn.Close()
+        Assert.Equal({"corp.local"}, lstRows)
+    End Sub
+
+    <Fact>
+    Public Sub ColumnView_IsStoredAndReadBack()
+        Dim objHandler As Object = TrustsReport()
+
+        ' The column view of the report window: [Trusting] taken off; then opened again.
+        Dim lstShown As New List(Of String)
+        For Each blnReadBack As Boolean In {False, True}
+            RunJob(Sub(frmMain)
+                       OpenReportWindow(frmMain)
+                       CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.CustomViewForm")), Form).ShowDialog(frmMain)
+                   End Sub, "CustomViewForm",
+                   Sub(frmView)
+                       Dim lstFields As CheckedListBox = Field(frmView, "LstFields")
+                       If blnReadBack Then
+                           lstShown.AddRange(lstFields.CheckedItems.Cast(Of String))
+                           frmView.Close()
+                       Else
+                           lstFields.SetItemChecked(lstFields.Items.IndexOf("Trusting"), False)
+                           Field(frmView, "CmdOk").PerformClick()
+                       End If
+                   End Sub, True)
+        Next
+
+        Assert.Equal({"Trusted"}, lstShown)
+        Dim objDomain As Object = Shell("ReportHelpers", "CreateObjectForARKManager", "Domain")
+        objDomain.GObj_DataHandler = objHandler
+        Assert.StartsWith("Select  [Domain Names], [Trusted] From tblTrust", objDomain.Query)
+    End Sub
+
     ''' <summary>A Power Export task (standard) of the program's own TaskSettings.</summary>
     Private Shared Function NewTask(ByVal strMode As String, ByVal strName As String) As Object
         Dim objTask As Object = Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.TaskSettings"))
@@ -184,10 +277,10 @@ Public Class CommonJobsTests
         Assert.Equal({"True", "/srv/reports", "CSV", "True", "admin@example.test"}, {CStr(objLoaded.ExportReport), objLoaded.ExportPath, objLoaded.ExportFormat, CStr(objLoaded.EmailReport), objLoaded.SentAddress})
     End Sub
 
-    ''' <summary>The scheduled tasks' database of the list (the manager's, NTFSManagerInfo.src).</summary>
-    Private Shared Function OpenScheduleDatabase() As Object
+    ''' <summary>The scheduled tasks' database of the list (the manager's, NTFSManagerInfo.src, or the auditor's, NTFSSAInfo.src).</summary>
+    Private Shared Function OpenScheduleDatabase(Optional ByVal strHandler As String = "Gobj_Manager_DataHandler") As Object
         Dim objConn As Object = Nothing
-        Dim objManager As Object = mShell.GetType("NtfsSecurityReports.StartupModule").GetField("Gobj_Manager_DataHandler", ANY).GetValue(Nothing)
+        Dim objManager As Object = mShell.GetType("NtfsSecurityReports.StartupModule").GetField(strHandler, ANY).GetValue(Nothing)
         Assert.True(mGlob.OpenConnection(objConn, objManager.DbName("Schedule")))
         Return objConn
     End Function
@@ -216,6 +309,31 @@ Public Class CommonJobsTests
         objConn = OpenScheduleDatabase()
         objRs = objConn.Execute("SELECT [TaskName] FROM [tblScheduleMain]")
         Assert.True(objRs.EOF)
+        objConn.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ScheduledTasks_TheAuditorsListReadsTheTasksPowerExportSaved()
+        ' Power Export's Finish registers a new task in the auditor's database (NTFSSAInfo.src).
+        Dim frmWizard As Form = CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.ReportWizardForm")), Form)
+        CObj(frmWizard).gTaskSettings = NewTask("Create", "Weekly shares")
+        frmWizard.GetType().GetMethod("RegisterNewTask", ANY).Invoke(frmWizard, {"Weekly shares", False})
+        frmWizard.Dispose()
+        Const TASK_ROW As String = "SELECT [TaskName] FROM [tblScheduleMain] WHERE [TaskName] = 'Weekly shares'"
+        Dim objConn As Object = OpenScheduleDatabase("GObj_DataHandler")
+        Assert.False(objConn.Execute(TASK_ROW).EOF)
+        objConn.Close()
+
+        ' The auditor's Scheduled Tasks read it; with no Task Scheduler here its job is not found,
+        ' so the list drops it from that database as it does the manager's.
+        RunJob(Sub(frmMain) CObj(frmMain).RunRibbonTask("ScheduledTasks"), "frmScheduleTask",
+               Sub(frmTasks)
+                   GetType(Form).GetMethod("OnActivated", ANY).Invoke(frmTasks, {EventArgs.Empty})
+                   frmTasks.Close()
+               End Sub)
+
+        objConn = OpenScheduleDatabase("GObj_DataHandler")
+        Assert.True(objConn.Execute(TASK_ROW).EOF)
         objConn.Close()
     End Sub
 

@@ -28,6 +28,7 @@ Partial Class MainForm
         Dim D_Ahandler As Object = New NTFSAuditorManager.DataHandler
         D_Ahandler.Copy(GObj_DataHandler)
 
+        frmScheduleTask.gScheduleDataHandler = GObj_DataHandler
         frmScheduleTask.ShowDialog()
         frmScheduleTask = Nothing
 
@@ -368,11 +369,11 @@ Partial Class MainForm
     End Sub
 
     Public Sub MnuPopupFilter_Click(eventSender As Object, eventArgs As EventArgs) Handles MnuPopupFilter.Click
-
+        MnuToolFilter_Click(eventSender, eventArgs)
     End Sub
 
     Public Sub MnuPopupPowerExport_Click(eventSender As Object, eventArgs As EventArgs) Handles MnuPopupPowerExport.Click
-        frmScheduleTask.ShowDialog()
+        ShowScheduleAndCopy()
     End Sub
 
     Public Sub MnuPopupPreview_Click(eventSender As Object, eventArgs As EventArgs)
