@@ -253,7 +253,7 @@ Public Class frmManagerPowerSearchReports
             Dim blnServerLvel As Boolean
             Dim SqlQuery As String
             Dim returnCode As String = String.Empty
-            Dim objReports As New NTFSAuditorManager.Reports()
+            Dim objReports As New NTFSManagerAnalyser.Reports()
             Dim strInfo As String = String.Empty
             Dim strServerList As String = String.Empty
             Dim strGroupsList As String = String.Empty
@@ -981,7 +981,7 @@ GetStatusErr:
         Dim strServerList As String = String.Empty
         Dim strGroupsList As String = String.Empty
 
-        Dim objReports As New NTFSAuditorManager.Reports()
+        Dim objReports As New NTFSManagerAnalyser.Reports()
         ' The list is cleared first, so each call yields exactly one query per non-empty folder in
         ' SharedFolderList. No duplicates build up across repeated exports.
         InputExportSettings.SQLQueryListExpEmail.Clear() 'Clear the List
