@@ -1,6 +1,6 @@
 Imports System.Runtime.InteropServices
 
-Namespace NTFSSecAuditorRPT
+Namespace Global.NTFSSecAuditorRPT
 
     ''' <summary>
     ''' The auditor's report component (ProgID NTFSSecAuditorRPT.ARKStandardReports). GetDCName
