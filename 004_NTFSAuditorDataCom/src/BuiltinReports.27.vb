@@ -252,7 +252,7 @@ Partial Public Class BuiltinReports
                 ' SearchSharedFolderObjectPermission. It is a field, so every scan on this
                 ' instance shares it.
                 MtFKiZ = strTableName1
-                Dim strTableName3 As String = strTableName2
+                SearchResultTableName = strTableName2
                 Dim enumerator1 As String = String.Empty
 
                 ' With no share list, nothing is scanned and no error is raised.
