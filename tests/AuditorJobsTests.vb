@@ -39,9 +39,7 @@ Public Class AuditorJobsTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
-            frmOpen.Dispose()
-        Next
+        DisposeOpenForms(mShell)
     End Sub
 
     Private Shared Function Call_(ByVal objTarget As Object, ByVal strMethod As String, ByVal ParamArray objArgs() As Object) As Object

@@ -8,6 +8,7 @@ Imports Xunit
 ' through its own controls. The data folder is a temporary one, named by the configuration file
 ' the program reads; the start's database check and initialisation make its databases.
 Public Class CommonJobsTests
+    Implements IDisposable
 
     Private Shared ReadOnly mShell As Assembly = Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NTFS Security Management Suite.exe"))
     Private Const ANY As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
@@ -335,6 +336,10 @@ Public Class CommonJobsTests
         objConn = OpenScheduleDatabase("GObj_DataHandler")
         Assert.True(objConn.Execute(TASK_ROW).EOF)
         objConn.Close()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        DisposeOpenForms(mShell)
     End Sub
 
 End Class

@@ -12,6 +12,7 @@ Imports Xunit
 ' from inside the wizard's own message loop, and what it recorded is read back. NTFS ACL writes are
 ' absent here, so each run ends with the manager's "not supported" error in its status.
 Public Class ManagerJobsTests
+    Implements IDisposable
 
     Private Shared ReadOnly mShell As Assembly = Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NTFS Security Management Suite.exe"))
     Private Const Members As BindingFlags = BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance
@@ -322,6 +323,10 @@ Public Class ManagerJobsTests
 
         Assert.Contains(lstShown, Function(s) s.StartsWith("frmOrphanedSID:") AndAlso s.EndsWith("No data found"))
         Assert.Contains("frmOrphanedSID-GetOrphanedSID" & vbTab & "5" & vbTab & "Operation is not supported on this platform.", File.ReadAllText(Path.Combine(mDataFolder, "PelveraNTFSSecurityManagementSuiteErrorLog.Log")))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        DisposeOpenForms(mShell)
     End Sub
 
 End Class

@@ -9,6 +9,7 @@ Imports Xunit
 ' configuration file the program reads. The shell's classes are the program's own (Friend), so they
 ' are reached by name.
 Public Class ShellTests
+    Implements IDisposable
 
     Private Shared ReadOnly mShell As Reflection.Assembly = Reflection.Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NTFS Security Management Suite.exe"))
 
@@ -134,6 +135,10 @@ Public Class ShellTests
 
         Assert.True(blnFromPane)
         Assert.True(blnAccountsStep)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        DisposeOpenForms(mShell)
     End Sub
 
 End Class

@@ -1,4 +1,6 @@
 Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
 Imports NTFSSecurityManagementSuiteCommon
 
 ' What several test classes set up or read back.
@@ -16,6 +18,18 @@ Friend Module TestData
         ProductConfiguration.ConfigurationManager.Serialize()
         Return strDataFolder
     End Function
+
+    ' What a test class that opens the main program's (008) windows leaves for the next one: none
+    ' of them. Every open form is disposed (a main window left shown and disabled kept the next
+    ' class's dialogs from closing), and so is the main window's default instance that the jobs
+    ' name (My.Forms.MainForm), which the next class then gets new.
+    Friend Sub DisposeOpenForms(ByVal objShell As Assembly)
+        For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
+            frmOpen.Dispose()
+        Next
+        Dim objForms As Object = objShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        objForms.GetType().GetProperty("MainForm").SetValue(objForms, Nothing)
+    End Sub
 
     ' The table names of an Access file, through ADOX.
     Friend Function TableNames(ByVal strDbFile As String) As List(Of String)
