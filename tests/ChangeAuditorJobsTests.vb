@@ -149,14 +149,10 @@ Public Class ChangeAuditorJobsTests
 
     <Fact>
     Public Sub RealTimeViewerShowsTheMessageOfTheStartedService()
-        ' As in ChangeAuditorTests, the WCF round trip runs in its own application domain.
+        ' As in ChangeAuditorTests, the WCF round trip runs in its own application domain (not unloaded).
         Dim objDomain As AppDomain = AppDomain.CreateDomain("EventViewer", Nothing, AppDomain.CurrentDomain.SetupInformation)
-        Try
-            objDomain.DoCallBack(AddressOf ViewTheStartedService)
-            Assert.Contains("Started Processing...", CStr(objDomain.GetData("Viewer")))
-        Finally
-            AppDomain.Unload(objDomain)
-        End Try
+        objDomain.DoCallBack(AddressOf ViewTheStartedService)
+        Assert.Contains("Started Processing...", CStr(objDomain.GetData("Viewer")))
     End Sub
 
     Private Shared Sub ViewTheStartedService()

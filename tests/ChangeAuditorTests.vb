@@ -130,14 +130,11 @@ Public Class ChangeAuditorTests
     Public Sub ConsoleLoggedInToTheStartedServiceHearsFromIt()
         ' Mono's WCF dispatcher leaves a completed TransactionScope on the pool threads it used
         ' (thread statics), which breaks later SQLite opens, so the round trip runs in its own
-        ' application domain.
+        ' application domain. It is not unloaded: Mono 6.8 crashed (SIGSEGV) in the whole run when
+        ' this domain and ChangeAuditorJobsTests' were both unloaded.
         Dim objDomain As AppDomain = AppDomain.CreateDomain("MonitorService", Nothing, AppDomain.CurrentDomain.SetupInformation)
-        Try
-            objDomain.DoCallBack(AddressOf LoginToTheStartedService)
-            Assert.Equal("Started Processing..." & vbCrLf, CStr(objDomain.GetData("Message")))
-        Finally
-            AppDomain.Unload(objDomain)
-        End Try
+        objDomain.DoCallBack(AddressOf LoginToTheStartedService)
+        Assert.Equal("Started Processing..." & vbCrLf, CStr(objDomain.GetData("Message")))
     End Sub
 
     Private Shared Sub LoginToTheStartedService()
