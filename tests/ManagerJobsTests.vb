@@ -21,17 +21,11 @@ Public Class ManagerJobsTests
     Private ReadOnly mShare As String
 
     Public Sub New()
-        Dim strRoot As String = Path.Combine(Path.GetTempPath(), "ManagerJobsTests-" & Guid.NewGuid().ToString("N"))
-        mDataFolder = Path.Combine(strRoot, "Pelvera NTFS Security Management Suite")
-        Directory.CreateDirectory(Path.Combine(mDataFolder, "Settings"))
-        mGlob.CommonAppDataPath = strRoot
-        mGlob.CommonApplicationPath = Nothing
-        ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = mDataFolder
-        ProductConfiguration.ConfigurationManager.Serialize()
+        mDataFolder = NewSuiteDataFolder("ManagerJobsTests")
         ' The program's files (015 and 019 DataHandler), as the program's start points them.
         mGlob.GStr_AppPath = mGlob.CurrentPath("", True)
         CObj(mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler").GetValue(Nothing)).GStr_Path = mGlob.GStr_AppPath
-        mShare = Path.Combine(strRoot, "Share")
+        mShare = Path.Combine(Path.GetDirectoryName(mDataFolder), "Share")
         Directory.CreateDirectory(Path.Combine(mShare, "Sub"))
         mShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
     End Sub

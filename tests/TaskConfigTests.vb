@@ -8,13 +8,7 @@ Public Class TaskConfigTests
     Private ReadOnly mDataFolder As String
 
     Public Sub New()
-        Dim strRoot As String = Path.Combine(Path.GetTempPath(), "TaskConfigTests-" & Guid.NewGuid().ToString("N"))
-        mDataFolder = Path.Combine(strRoot, "Pelvera NTFS Security Management Suite")
-        Directory.CreateDirectory(Path.Combine(mDataFolder, "Settings"))
-        mGlob.CommonAppDataPath = strRoot
-        mGlob.CommonApplicationPath = Nothing
-        ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = mDataFolder
-        ProductConfiguration.ConfigurationManager.Serialize()
+        mDataFolder = NewSuiteDataFolder("TaskConfigTests")
     End Sub
 
     <Fact>
