@@ -94,6 +94,18 @@ Partial Public Class BuiltinReports
         Try
             If varShareFoldersList.Length <= 0 Then Exit Function
 
+            ' Each share folder and its subfolders down to the share's level (with the level flag
+            ' set and level 0, the whole tree) get their ACL read.
+            ForEachReportShare(varShareFoldersList, varEnumShareFolderslevel, varSubFolderlevelList, strTableName1, strTableName2, varShareDomainList,
+                               Sub(strShare, strServer, blnSub, strDomain)
+                                   Dim lstFolders As New List(Of String)
+                                   TraverseSubFolders(strShare, IIf(blnSub, Subfolderlevel, 0), lstFolders)
+                                   If blnSub And Subfolderlevel = 0 Then lstFolders.AddRange(Directory.GetDirectories(strShare, "*", SearchOption.AllDirectories))
+                                   For Each strFolder As String In lstFolders
+                                       GetFolderObjectPermissions(strServer, strFolder, False, strDomain)
+                                   Next
+                               End Sub)
+
             For i = 0 To varShareFoldersList.Length - 1
                 strShareUNCPath = varShareFoldersList(i)
 
