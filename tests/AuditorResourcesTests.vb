@@ -5,8 +5,8 @@ Imports NTFSSecurityManagementSuiteCommon
 ''' <summary>015's folder permission report creates the report component NTFSSecAuditorRPT.Resources and collects.</summary>
 Public Class AuditorResourcesTests
 
-    <Fact>
-    Public Sub FolderReportCreatesTheResourcesComponentAndCollects()
+    ''' <summary>Runs 015's Collect of strReportID on a folder made for the test and returns the error log.</summary>
+    Private Function CollectReport(ByVal strReportID As String) As String
         Dim strDataFolder As String = TestData.NewSuiteDataFolder("resources")
         ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
         Dim objData As New NTFSAuditorManager.DataHandler()
@@ -14,17 +14,28 @@ Public Class AuditorResourcesTests
         objData.GGrid = New Windows.Forms.DataGridView()
         objData.CheckDb("Reports")
         objData.GStr_Resource = "Reports"
-        objData.GStr_Tab = "Reports-Report212"
+        objData.GStr_Tab = "Reports-" & strReportID
         Dim objReports As New NTFSAuditorManager.Reports()
         objReports.GObj_DataHandler = objData
         Dim strFolder As String = Path.Combine(strDataFolder, "data")
         Directory.CreateDirectory(Path.Combine(strFolder, "hr"))
 
-        objReports.Collect("Report212", 0, True, , , , New Object() {strFolder, ""})
+        objReports.Collect(strReportID, 0, True, , , , New Object() {strFolder, ""})
 
-        Dim strLog As String = File.ReadAllText(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"))
+        Return File.ReadAllText(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"))
+    End Function
+
+    <Fact>
+    Public Sub FolderReportCreatesTheResourcesComponentAndCollects()
+        Dim strLog As String = CollectReport("Report212")
         Assert.DoesNotContain("ActiveX", strLog)
         Assert.Contains("GetFileObjectPermission", strLog)
+    End Sub
+
+    ''' <summary>211 reads the ACL of the shared folder (GetFolderObjectPermissions, which fails on Mono and is logged).</summary>
+    <Fact>
+    Public Sub FolderPermissionReportReadsTheAclOfTheSharedFolder()
+        Assert.Contains("GetFolderObjectPermissions", CollectReport("Report211"))
     End Sub
 
 End Class
