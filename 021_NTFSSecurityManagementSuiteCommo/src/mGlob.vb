@@ -648,7 +648,7 @@ Partial Public Module mGlob
         If IncludeBackSlash Then
             ' This is relative to the executable's folder, not the configured data folder used by
             ' CurrentPath.
-            ProgramFilePath = Application.StartupPath & IIf(Right(Application.StartupPath, 1) <> "\", "\", "") & AStr_FileName
+            ProgramFilePath = Application.StartupPath & IIf(Right(Application.StartupPath, 1) <> Path.DirectorySeparatorChar, Path.DirectorySeparatorChar, "") & AStr_FileName
         Else
             ProgramFilePath = Application.StartupPath & AStr_FileName
         End If

@@ -436,7 +436,7 @@ Partial Friend Class MainForm
                 ' No command-line arguments are passed, so this call does not hand the selections
                 ' read above to the evaluator. The executable must sit in the application's
                 ' startup folder.
-                objProcess.StartInfo = New ProcessStartInfo(Application.StartupPath + "\NTFSSharePermissionEvaluator.exe")
+                objProcess.StartInfo = New ProcessStartInfo(IO.Path.Combine(Application.StartupPath, "NTFSSharePermissionEvaluator.exe"))
                 ' With the default UseShellExecute of .NET Framework, the RunAs verb asks for
                 ' elevation through the UAC prompt. If the user declines, Start throws, the
                 ' exception is only logged, and the detail load below is skipped.
