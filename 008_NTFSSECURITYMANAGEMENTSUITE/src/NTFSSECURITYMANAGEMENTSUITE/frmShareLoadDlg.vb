@@ -74,9 +74,9 @@ Public Class frmShareLoadDlg
         Try
             'Set the combobox text to the SERVER_PROFILE
             HostOptionCombo.Text = SERVER_PROFILE
-            ' Adding domains is offered only in ShowAllComputers mode and with the server option
+            ' Adding domains is offered only in Active Directory mode and with the server option
             ' chosen.
-            If ADConnectionManager.EnumerationMode = EnumerationMode.ShowAllComputers And HostOptionCombo.Text = SERVER_PROFILE Then
+            If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration And HostOptionCombo.Text = SERVER_PROFILE Then
                 AddToolStrip.Enabled = True
             Else
                 AddToolStrip.Enabled = False
@@ -619,7 +619,7 @@ Public Class frmShareLoadDlg
                 ' load scan profile and populates computer names
                 Call FillTreeWithScanProfileComputersWithDomains(tvwUserListServers, False, False, "computers", False, False, False, False, False, False, False)
             End If
-            If ADConnectionManager.EnumerationMode = EnumerationMode.ShowAllComputers And HostOptionCombo.Text = SERVER_PROFILE Then
+            If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration And HostOptionCombo.Text = SERVER_PROFILE Then
                 AddToolStrip.Enabled = True
             Else
                 AddToolStrip.Enabled = False
@@ -632,7 +632,7 @@ Public Class frmShareLoadDlg
 
     'To add domain items from the Active directory
     Private Sub tsbAddDomain_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddDomainButton.Click
-        If ADConnectionManager.EnumerationMode = EnumerationMode.ShowAllComputers And HostOptionCombo.Text = SERVER_PROFILE Then
+        If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration And HostOptionCombo.Text = SERVER_PROFILE Then
             Dim strEntry As String = ""
             Dim blnPathChanged As Boolean = False
             ADConnectionManager.GetBindingOptions(strEntry, blnPathChanged, Nothing, True)
@@ -726,7 +726,7 @@ Public Class frmShareLoadDlg
         ' REPORT_ID with "Report" removed must be numeric or CShort throws, and nothing here
         ' catches it. For example "Report230" gives 230. For 220 or below the method does nothing
         ' at all.
-        Dim varReportID As Int16 = CShort(Replace(REPORT_ID, "Report", ""))
+        Dim varReportID As Int16 = CShort(Replace(ReportHelpers.REPORT_ID, "Report", ""))
         If varReportID > 220 Then
 
             ' collect the details of windows machines with given server name.
