@@ -153,7 +153,8 @@ ErrHandler:
             ComputerNumValue = CInt(Replace(_reportSelection.ReportKey, "Report", ""))
         End If
 
-        ' Below 100 gives 3 steps, 101 to 199 gives 4, 201 to 220 gives 2 and 221 to 299 gives 3.
+        ' Below 100 gives 3 steps, 101 to 199 gives 4, 201 to 220 gives 3 (server, then folders)
+        ' and 221 to 299 gives 5 (server, accounts, server, folders), as ToggleFrames runs them.
         ' Exactly 100, 200 and anything from 300 up fall to the last branch and give 2.
         If ComputerNumValue < 100 Then
             TotalSteps = 3
@@ -161,9 +162,9 @@ ErrHandler:
             TotalSteps = 4
         ElseIf ComputerNumValue > 200 And ComputerNumValue < 300 Then
             If ComputerNumValue > 220 Then
-                TotalSteps = 3
+                TotalSteps = 5
             Else
-                TotalSteps = 2
+                TotalSteps = 3
             End If
         Else
             TotalSteps = 2
