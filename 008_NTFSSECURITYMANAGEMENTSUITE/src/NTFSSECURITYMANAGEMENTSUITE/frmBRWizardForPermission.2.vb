@@ -233,6 +233,10 @@ Partial Public Class frmBRWizardForPermission
     Private Sub OnFormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
         NtfsSecurityReports.ReportHelpers.IsInputAlreadyGiven = False
     End Sub
+
+    ''' <summary>Closing, as in the DAC copy: Cancel and Finish set the selection's state before they close.</summary>
+    Private Sub OnFormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
+    End Sub
     Private Sub InitializeServerTree(ByRef ThistreeView As TreeView)
         ThistreeView.Nodes.Clear()
         ' The node key equals its text, so later lookups by "shares" or "dc" find these roots.
