@@ -129,6 +129,15 @@ Public Class AuditorJobsTests
         Assert.Equal(LocalShare, Scalar(strDbFile, "Select [Folder Path] from [tblSharedFoldersList] where [ReportID] = '" & strReportID & "'"))
     End Sub
 
+    ''' <summary>Folders made for the test, as UNC paths of this computer ("\\.\..."), which MONO_IOMAP maps to them.</summary>
+    Private Function MakeFolders(ByVal ParamArray arrNames As String()) As String()
+        Dim strRoot As String = Path.GetDirectoryName(mDataFolder)
+        Return arrNames.Select(Function(strName)
+                                   Directory.CreateDirectory(Path.Combine(strRoot, strName))
+                                   Return "\\." & Path.Combine(strRoot, strName).Replace("/", "\")
+                               End Function).ToArray()
+    End Function
+
     Private Shared ReadOnly Property DataHandler As NTFSAuditorManager.DataHandler
         Get
             Return mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler").GetValue(Nothing)
@@ -149,13 +158,14 @@ Public Class AuditorJobsTests
                                                                     tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes.Find("Report211", False)(0)
                                                                     objInfo = Field(frmWizard, "_reportSelection")
                                                                     Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                                                    ' The domain tree (Active Directory, absent) as it lists an unexpanded domain.
+                                                                    CType(Field(frmWizard, "tvwSharedFolderListServers"), TreeView).Nodes.Add("WORKGROUP").Nodes.Add("", "", "torch")
+                                                                    Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
                                                                     ' The share is looked up on the network: absent here.
                                                                     CType(Field(frmWizard, "txtFolderPath"), TextBox).Text = LocalShare
                                                                     Call_(frmWizard, "AddFolder", Nothing, EventArgs.Empty)
                                                                     ' The row Add Folder makes once the share answers.
                                                                     Call_(frmWizard, "AddShareRow", Field(frmWizard, "grdFolders"), LocalShare, Field(frmWizard, "_selectedShares"), "WORKGROUP")
-                                                                    ' The domain tree (Active Directory, absent) as it lists an unexpanded domain.
-                                                                    CType(Field(frmWizard, "tvwSharedFolderListServers"), TreeView).Nodes.Add("WORKGROUP").Nodes.Add("", "", "torch")
                                                                     Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
                                                                 End Sub)
 
@@ -163,6 +173,36 @@ Public Class AuditorJobsTests
         ' The window fills its grid through OleDb (Jet), absent here: its query is run on the stored rows.
         Dim frmReport As Object = frmMain.MdiChildren.Single()
         Assert.Equal("\\localhost\data\hr", Scalar(frmReport.ReportDBName, frmReport.ReportViewerSQLQuery))
+    End Sub
+
+    ''' <summary>
+    ''' A folder report (201-220) runs server, then folders: two folders of this computer typed on
+    ''' the folder step reach the report, whose collector reads the ACL of each (refused here, logged).
+    ''' </summary>
+    <Fact>
+    Public Sub BuiltinPermissionReport_TakesTwoFoldersOnItsFolderStepAndReadsTheirAcls()
+        Dim arrFolders As String() = MakeFolders("hr", "sales")
+        Dim blnFolderStepShown As Boolean
+        Dim frmMain As Form = RunTask("BuitinPermissionsReport", Sub(frmWizard)
+                                                                    Dim tvwReports As TreeView = Field(frmWizard, "tvwBuiltinReport")
+                                                                    tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes.Find("Report211", False)(0)
+                                                                    Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                                                    CType(Field(frmWizard, "tvwSharedFolderListServers"), TreeView).Nodes.Add("WORKGROUP").Nodes.Add("", "", "torch")
+                                                                    Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                                                    blnFolderStepShown = CType(Field(frmWizard, "frFolders"), Control).Visible AndAlso CStr(Field(frmWizard, "lblInfo").Text) = "Step 3 of 3"
+                                                                    For Each strFolder As String In arrFolders
+                                                                        CType(Field(frmWizard, "txtFolderPath"), TextBox).Text = strFolder
+                                                                        Call_(frmWizard, "AddFolder", Nothing, EventArgs.Empty)
+                                                                    Next
+                                                                    Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                                                End Sub)
+
+        Assert.True(blnFolderStepShown)
+        Assert.Empty(mMessages)
+        Dim objInfo As BuiltinReportSelectionInfo = CObj(frmMain.MdiChildren.Single()).BRSelectionInfoObject
+        Assert.Equal(arrFolders, CType(objInfo.SharedFolderList, Object()).Take(objInfo.SharedFolderCounter).Cast(Of String)().ToArray())
+        Dim strLog As String = File.ReadAllText(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"))
+        Assert.True(strLog.Split(New String() {"GetFolderObjectPermissions"}, StringSplitOptions.None).Length - 1 >= 2)
     End Sub
 
     <Fact>
