@@ -105,7 +105,9 @@ Partial Public Class frmDACWizardForPermission
             Exit Sub
         End If
         If cmdCancel.Text = "&Finish" Then
-            If ServerGrid.Rows.Count > 1 Then
+            If frFolders.Visible Then
+                CommitFolderSelection()
+            ElseIf ServerGrid.Rows.Count > 1 Then
                 GetGridViewElements()
             Else
                 GetTreeElements()
@@ -126,18 +128,21 @@ ErrHandler:
     End Sub
 
     ''' <summary>
-    ''' Shows the panel of the current step: the report list, then the domains/servers, then the
-    ''' accounts; the last step turns Next into Finish.
+    ''' Shows the panel of the current step as UpdateStepInfo names the steps: the report list, then
+    ''' the servers (217), the folders (the other reports to 220), or the accounts and then the
+    ''' folders (221 and up); the last step turns Next into Finish.
     ''' </summary>
     Private Sub ToggleFrames()
+        Dim reportNumber As Integer = CInt(Val(Replace(_reportSelection.ReportKey, "Report", "")))
         fraReportSelection.Visible = (_currentStep = 1)
-        fraServer.Visible = (_currentStep = 2)
-        frSelectAccounts.Visible = (_currentStep = 3)
+        fraServer.Visible = (_currentStep = 2 And reportNumber = 217)
+        frSelectAccounts.Visible = (_currentStep = 2 And reportNumber > 220)
         frUserListServerSelection.Visible = False
         frShareListServerSelection.Visible = False
-        frFolders.Visible = False
+        frFolders.Visible = (_currentStep > 1 And Not fraServer.Visible And Not frSelectAccounts.Visible)
         If fraServer.Visible Then fraServer.BringToFront()
         If frSelectAccounts.Visible Then frSelectAccounts.BringToFront()
+        If frFolders.Visible Then frFolders.BringToFront()
         cmdOK.Enabled = _currentStep > 1 And Not (IsInputFromActionPane And _currentStep = 2)
         cmdCancel.Text = IIf(_currentStep = _selectedServerIndex, "&Finish", "&Next")
         UpdateStepInfo()
@@ -153,10 +158,30 @@ ErrHandler:
         End If
         If Not ReportHelpers.ListItemPresentBR(FolderGrid, strFullName) Then
             NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strFullName, strComputer)
+            If _sharedFoldersCollection Is Nothing Then _sharedFoldersCollection = New Collection()
             AddSharedFolderRow(FolderGrid, strFullName, _sharedFoldersCollection, strComputer)
         End If
         txtFolderPath.Text = String.Empty
         UpdateShareButtonStates()
+    End Sub
+
+    ''' <summary>
+    ''' Finish on the folder step, as in the BR original: the grid's folders (not its link row)
+    ''' become the selection's folder list and the wizard closes; with none it asks for one.
+    ''' </summary>
+    Private Sub CommitFolderSelection()
+        Dim lstFolders As New List(Of Object)
+        For Each row As DataGridViewRow In FolderGrid.Rows
+            If CStr(row.Cells(0).Value) <> "Click here to add server or shared folder" Then lstFolders.Add(row.Cells(0).Value)
+        Next
+        If lstFolders.Count = 0 Then
+            MessageBox.Show("Select atleast one shared Folder", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
+        End If
+        _reportSelection.SharedFolderCounter = lstFolders.Count
+        _reportSelection.SharedFolderList = lstFolders.ToArray()
+        _reportSelection.IsDialogCancelled = False
+        Me.Close()
     End Sub
 
     ''' <summary>The Cancel button (cmdClose): the selection counts as cancelled and the wizard closes.</summary>
