@@ -312,6 +312,9 @@ Public Class frmManagerReport
         GObj_DataHandler.GStr_Tab = "Reports" & "-" & mBRSelectionInfoObject.ReportKey
 
         SetProgrssStatusIndicatorDisplaySettings(True)
+        ' The collectors of both branches work on the data handler's grid and resource: this
+        ' window's, as the other report windows bind it.
+        Call SetDataHandler(Me, "Reports")
 
         ' Both flags are evaluated, because And does not short-circuit. Only permission search
         ' reports take this branch; everything else goes to the domain/server branch.
@@ -428,9 +431,6 @@ Public Class frmManagerReport
             ' Same repaint lock as the search-report branch. It is released by the same
             ' LockWindowUpdate(0) at the end.
             ReportHelpers.LockWindowUpdate(Me.Handle.ToInt32)
-            ' The collectors work on the data handler's grid and resource: this window's, as the
-            ' other report windows bind it.
-            Call SetDataHandler(Me, "Reports")
             objReports.EnumMode = ADConnectionManager.EnumerationMode
             ' When both counters are zero, no Collect runs, but the grid is still filled from
             ' objReports.Query below.
