@@ -91,6 +91,12 @@ Public Class AuditorJobsTests
         ' The program's one main window (My.Forms.MainForm), which the report windows name.
         Dim objForms As Object = mShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
         Dim frmMain As Form = objForms.GetType().GetProperty("MainForm").GetValue(objForms)
+        RunAndDrive(frmMain, Sub() CObj(frmMain).RunRibbonTask(strTask), drive)
+        Return frmMain
+    End Function
+
+    ''' <summary>Runs act in the main window shown; the first form act shows is handed to drive.</summary>
+    Private Sub RunAndDrive(ByVal frmMain As Form, ByVal act As Action, ByVal drive As Action(Of Form))
         Dim frmDriven As Form = Nothing
         frmMain.Show()
         Dim tmrDrive As New Timer With {.Interval = 300}
@@ -105,10 +111,9 @@ Public Class AuditorJobsTests
                                       Next
                                   End Sub
         tmrDrive.Start()
-        CloseDialogsWhile(Function(f) f Is frmMain OrElse frmDriven Is Nothing OrElse f Is frmDriven, Sub() CObj(frmMain).RunRibbonTask(strTask))
+        CloseDialogsWhile(Function(f) f Is frmMain OrElse frmDriven Is Nothing OrElse f Is frmDriven, act)
         tmrDrive.Stop()
-        Return frmMain
-    End Function
+    End Sub
 
     Private Shared Function Scalar(ByVal strDbFile As String, ByVal strSql As String) As Object
         Dim objConnection As Object = CreateObject("ADODB.Connection")
@@ -275,6 +280,51 @@ Public Class AuditorJobsTests
                                                     End Sub)
         Assert.Equal(New String() {"The DAC Reports can run on Windows 8, Windows Server 2012 and later version computers only."}, mMessages.ToArray())
         Assert.Empty(frmMain.MdiChildren)
+    End Sub
+
+    ''' <summary>
+    ''' A DAC folder report past the Windows-version gate (ShowDacReports lets only Windows 8 and
+    ''' Server 2012 through, so its steps past the gate are run here as it runs them): Finish with no
+    ''' folder asks for one; two folders added through Add on the folder step reach the report
+    ''' window, which collects them to the end (its collector hands them to 004's DAC folder walk).
+    ''' </summary>
+    <Fact>
+    Public Sub DacReports_TakeFoldersThroughAddFolderAndCollectThem()
+        Dim arrFolders As String() = MakeFolders("hr", "sales")
+        Dim objForms As Object = mShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        Dim frmMain As Form = objForms.GetType().GetProperty("MainForm").GetValue(objForms)
+        Dim objInfo As New BuiltinReportSelectionInfo With {.ReportCategory = "DAC Reports", .IspermissionReport = True, .IsSearchReport = True, .IsDialogCancelled = True}
+        Dim frmWizard As New frmDACWizardForPermission With {.BRSelectionInfoObject = objInfo}
+        Dim blnFolderStepShown As Boolean
+        Dim frmReport As frmManagerReport = Nothing
+        RunAndDrive(frmMain, Sub()
+                           frmWizard.ShowDialog()
+                           If Not objInfo.IsDialogCancelled Then
+                               frmReport = New frmManagerReport With {.BRSelectionInfoObject = objInfo, .MdiParent = frmMain}
+                               frmReport.Show()
+                               frmReport.Collect(False)
+                           End If
+                       End Sub,
+              Sub(frmDriven)
+                  Dim tvwReports As TreeView = Field(frmDriven, "tvwBuiltinReport")
+                  tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes.Find("Report216", False)(0)
+                  Call_(frmDriven, "GoToNextStep", Nothing, EventArgs.Empty)
+                  blnFolderStepShown = CType(Field(frmDriven, "frFolders"), Control).Visible
+                  Call_(frmDriven, "GoToNextStep", Nothing, EventArgs.Empty)
+                  For Each strFolder As String In arrFolders
+                      CType(Field(frmDriven, "txtFolderPath"), TextBox).Text = strFolder
+                      Call_(frmDriven, "AddFolder", Nothing, EventArgs.Empty)
+                  Next
+                  Call_(frmDriven, "GoToNextStep", Nothing, EventArgs.Empty)
+              End Sub)
+
+        Assert.True(blnFolderStepShown)
+        Assert.Equal(New String() {"Select atleast one shared Folder"}, mMessages.ToArray())
+        Assert.Equal(arrFolders, CType(frmReport.BRSelectionInfoObject.SharedFolderList, Object()).Cast(Of String)().ToArray())
+        Assert.Equal("Status: Success", CStr(Field(frmReport, "StatusLabel").Text))
+        Dim strLog As String = File.ReadAllText(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"))
+        Assert.DoesNotContain("CollectAsync", strLog)
+        Assert.Contains("GetShareDACpermissionsforfolder", strLog)
     End Sub
 
     <Fact>
