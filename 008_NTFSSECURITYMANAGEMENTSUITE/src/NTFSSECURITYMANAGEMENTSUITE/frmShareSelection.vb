@@ -27,7 +27,9 @@ Partial Public Class frmShareSelection
     Friend WithEvents rdoSelectShares As System.Windows.Forms.RadioButton
     Friend WithEvents tvwSharedFolder As System.Windows.Forms.TreeView
     Friend WithEvents rdoAllShares As System.Windows.Forms.RadioButton
-    Friend WithEvents pnlCredentials As System.Windows.Forms.Panel
+    ' Load hides it for the auditor; the designer's panel of that name (DomainPanel) also holds the
+    ' server name box the auditor's server option needs, so it stays a panel off the form.
+    Friend WithEvents pnlCredentials As New System.Windows.Forms.Panel
     Friend WithEvents cboServerName As System.Windows.Forms.ComboBox
     Friend WithEvents lblServerName As System.Windows.Forms.Label
     Friend WithEvents cboUserName As System.Windows.Forms.ComboBox
