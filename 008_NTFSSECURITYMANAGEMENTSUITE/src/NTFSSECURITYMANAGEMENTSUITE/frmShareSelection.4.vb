@@ -279,8 +279,10 @@ Partial Public Class frmShareSelection
         End If
     End Sub
 
-    Private Sub HandleNoOp(sender As Object, e As EventArgs)
-
+    ''' <summary>"Scan Profiles": index 3, the share profiles, listed when the panel first opens.</summary>
+    Private Sub HandleNoOp(sender As Object, e As EventArgs) Handles StartButton.Click, RetryButton.Click
+        ShowSharesOption(3, SearchPanel, StartButton, RetryButton)
+        If FavoritesTree.Nodes.Count = 0 Then LoadExistingShareProfiles(FavoritesTree)
     End Sub
     ''' <summary>
     ''' This runs after a collapse, not before an expand. It marks the next click on a check-box

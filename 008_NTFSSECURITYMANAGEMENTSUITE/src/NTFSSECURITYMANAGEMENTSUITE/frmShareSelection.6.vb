@@ -375,8 +375,26 @@ LErrorHandler:
         NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "cmdAddFolder_Click")
     End Sub
 
-    Private Sub OnSharesLoaded(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    ''' <summary>"Select shares from server" (the auditor's panel on Load): index 0, the server name.</summary>
+    Private Sub OnSharesLoaded(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ApplyButton.Click
+        ShowSharesOption(0, ShareListPanel, ApplyButton)
+    End Sub
 
+    ''' <summary>
+    ''' An option button of either row (ActionPanel, ProgressPanel) shows its panel and is
+    ''' highlighted; OK checks the option by the auditor row's caption, and the callers read the
+    ''' index: 0 server shares, 1 typed paths, 2 network tree, 3 scan profiles.
+    ''' </summary>
+    Private Sub ShowSharesOption(ByVal intIndex As Integer, ByVal pnlOption As Panel, ByVal ParamArray btnOptions() As Button)
+        SelectedValue = btnOptions(0).Text
+        SelectedButtonIndex = intIndex
+        For Each btnEach As Button In New Button() {ApplyButton, NextButton, BackButton, StartButton, StopButton, PauseButton, RetryButton}
+            btnEach.BackColor = If(btnOptions.Contains(btnEach), SystemColors.Highlight, SystemColors.GradientInactiveCaption)
+            btnEach.ForeColor = If(btnOptions.Contains(btnEach), SystemColors.HighlightText, SystemColors.ControlText)
+        Next
+        For Each pnlEach As Panel In New Panel() {ShareListPanel, ButtonPanel, FooterPanel, SearchPanel}
+            pnlEach.Visible = pnlEach Is pnlOption
+        Next
     End Sub
 
     Private Sub AddShareRow(ByRef grdShares As System.Windows.Forms.DataGridView, ByRef mstrFolder As String, ByVal strDomainName As String)
@@ -407,8 +425,9 @@ LErrorHandler:
         End If
     End Sub
 
-    Private Sub OnSharesGridLoad(ByVal eventSender As Object, ByVal eventArgs As EventArgs)
-
+    ''' <summary>"Manually enter Share/ folder path" (the manager's panel on Load): index 1, the share grid.</summary>
+    Private Sub OnSharesGridLoad(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles NextButton.Click, StopButton.Click
+        ShowSharesOption(1, ButtonPanel, NextButton, StopButton)
     End Sub
 
     Private Sub UpdateAddButtonState(ByVal sender As Object, ByVal e As System.EventArgs) Handles SearchTextBox.TextChanged

@@ -500,7 +500,9 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
 #End Region
 
 #Region " other UI events"
-        Private Sub OnNoOperation(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        ''' <summary>"Browse Network domains to select Servers and Shares": index 2, the domain tree.</summary>
+        Private Sub OnNoOperation(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BackButton.Click, PauseButton.Click
+            ShowSharesOption(2, FooterPanel, BackButton, PauseButton)
         End Sub
 
         ''' <summary>
