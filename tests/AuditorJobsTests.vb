@@ -87,16 +87,23 @@ Public Class AuditorJobsTests
     ''' Runs one ribbon task in the program's main window. The first form the job shows is handed
     ''' to drive (inside its modal loop). The main window is handed back.
     ''' </summary>
-    Private Function RunTask(ByVal strTask As String, ByVal drive As Action(Of Form)) As Form
-        ' The program's one main window (My.Forms.MainForm), which the report windows name.
-        Dim objForms As Object = mShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
-        Dim frmMain As Form = objForms.GetType().GetProperty("MainForm").GetValue(objForms)
-        RunAndDrive(frmMain, Sub() CObj(frmMain).RunRibbonTask(strTask), drive)
+    Private Function RunTask(ByVal strTask As String, ByVal drive As Action(Of Form), Optional ByVal isAlsoKept As Func(Of Form, Boolean) = Nothing) As Form
+        Dim frmMain As Form = MainWindow()
+        RunAndDrive(frmMain, Sub() CObj(frmMain).RunRibbonTask(strTask), drive, isAlsoKept)
         Return frmMain
     End Function
 
-    ''' <summary>Runs act in the main window shown; the first form act shows is handed to drive.</summary>
-    Private Sub RunAndDrive(ByVal frmMain As Form, ByVal act As Action, ByVal drive As Action(Of Form))
+    ''' <summary>The program's one main window (My.Forms.MainForm), which the report windows name.</summary>
+    Private Shared Function MainWindow() As Form
+        Dim objForms As Object = mShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        Return objForms.GetType().GetProperty("MainForm").GetValue(objForms)
+    End Function
+
+    ''' <summary>
+    ''' Runs act in the main window shown; the first form act shows is handed to drive. Forms that
+    ''' isAlsoKept keeps (a dialog the test drives itself) are not closed.
+    ''' </summary>
+    Private Sub RunAndDrive(ByVal frmMain As Form, ByVal act As Action, ByVal drive As Action(Of Form), Optional ByVal isAlsoKept As Func(Of Form, Boolean) = Nothing)
         Dim frmDriven As Form = Nothing
         frmMain.Show()
         Dim tmrDrive As New Timer With {.Interval = 300}
@@ -111,7 +118,7 @@ Public Class AuditorJobsTests
                                       Next
                                   End Sub
         tmrDrive.Start()
-        CloseDialogsWhile(Function(f) f Is frmMain OrElse frmDriven Is Nothing OrElse f Is frmDriven, act)
+        CloseDialogsWhile(Function(f) f Is frmMain OrElse frmDriven Is Nothing OrElse f Is frmDriven OrElse (isAlsoKept IsNot Nothing AndAlso isAlsoKept(f)), act)
         tmrDrive.Stop()
     End Sub
 
@@ -230,6 +237,47 @@ Public Class AuditorJobsTests
         Assert.Equal("Status: Failed", frmReport.lblStatus.Text)
     End Sub
 
+    ''' <summary>
+    ''' The vulnerability wizard's share dialog opens on "Select shares from server", whose OK asks
+    ''' for a server name; "Manually enter" shows the typed-path panel, whose share reaches the
+    ''' wizard's folder list.
+    ''' </summary>
+    <Fact>
+    Public Sub SecurityVulnerabilities_ShareDialogSwitchesPanelsAndAddsATypedShare()
+        Dim strFolder As String = MakeFolders("hr")(0)
+        Dim blnPanelsSwitched As Boolean
+        Dim lstFolderRows As New List(Of String)
+        Dim tmrDialog As New Timer With {.Interval = 50}
+        AddHandler tmrDialog.Tick, Sub()
+                                       Dim frmDialog As Form = Application.OpenForms.OfType(Of frmShareSelection)().FirstOrDefault(Function(f) f.Visible)
+                                       If frmDialog Is Nothing Then Exit Sub
+                                       tmrDialog.Stop()
+                                       Call_(frmDialog, "HandleOkClick", Nothing, EventArgs.Empty)
+                                       Call_(Field(frmDialog, "NextButton"), "OnClick", EventArgs.Empty)
+                                       blnPanelsSwitched = CType(Field(frmDialog, "ButtonPanel"), Control).Visible AndAlso Not CType(Field(frmDialog, "ShareListPanel"), Control).Visible
+                                       CType(Field(frmDialog, "SearchTextBox"), TextBox).Text = strFolder
+                                       Call_(frmDialog, "HandleAddFolderClick", Nothing, EventArgs.Empty)
+                                       ' The row Add makes once the share's domain answers (NetAPI, absent here).
+                                       Call_(frmDialog, "AddShareRow", Field(frmDialog, "ShareGrid"), strFolder, "WORKGROUP")
+                                       Call_(frmDialog, "HandleOkClick", Nothing, EventArgs.Empty)
+                                   End Sub
+        RunTask("SecurityVulnerabilities", Sub(frmWizard)
+                                               Dim tvwReports As TreeView = Field(frmWizard, "tvwSecurityReport")
+                                               tvwReports.SelectedNode = tvwReports.Nodes.Find("Report232", True)(0)
+                                               Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                               tmrDialog.Start()
+                                               Call_(frmWizard, "SharedFoldersGridCellClick", Nothing, New DataGridViewCellEventArgs(0, 0))
+                                               lstFolderRows.AddRange(CType(Field(frmWizard, "FolderGridView"), DataGridView).Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Value)))
+                                           End Sub, Function(f) TypeOf f Is frmShareSelection)
+
+        ' The server option's OK with no server; then Add of the typed path stops at its domain (NetAPI).
+        Assert.Equal("Enter a valid server name.", mMessages(0))
+        Assert.StartsWith("Unable to determine domain name", mMessages(1))
+        Assert.True(blnPanelsSwitched)
+        Assert.Contains(strFolder, lstFolderRows)
+        Assert.DoesNotContain("Enter the name of a server (All Shares)", lstFolderRows)
+    End Sub
+
     ''' <summary>The power search job as a user runs it on a share of this computer, saving it under a name.</summary>
     Private Function RunPowerSearch(ByVal strShare As String, ByVal strName As String) As Form
         Return RunTask("PermissionPowerSearch", Sub(frmWizard)
@@ -291,8 +339,7 @@ Public Class AuditorJobsTests
     <Fact>
     Public Sub DacReports_TakeFoldersThroughAddFolderAndCollectThem()
         Dim arrFolders As String() = MakeFolders("hr", "sales")
-        Dim objForms As Object = mShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
-        Dim frmMain As Form = objForms.GetType().GetProperty("MainForm").GetValue(objForms)
+        Dim frmMain As Form = MainWindow()
         Dim objInfo As New BuiltinReportSelectionInfo With {.ReportCategory = "DAC Reports", .IspermissionReport = True, .IsSearchReport = True, .IsDialogCancelled = True}
         Dim frmWizard As New frmDACWizardForPermission With {.BRSelectionInfoObject = objInfo}
         Dim blnFolderStepShown As Boolean
