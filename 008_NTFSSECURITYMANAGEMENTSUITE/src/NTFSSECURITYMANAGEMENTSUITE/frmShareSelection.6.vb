@@ -383,11 +383,12 @@ LErrorHandler:
     ''' <summary>
     ''' An option button of either row (ActionPanel, ProgressPanel) shows its panel and is
     ''' highlighted; OK checks the option by the auditor row's caption, and the callers read the
-    ''' index: 0 server shares, 1 typed paths, 2 network tree, 3 scan profiles.
+    ''' index: 0 server shares, 1 typed paths, 2 network tree, 3 scan profiles; the manager row
+    ''' (FileServerNotRequire) has no server option, so its callers read them one lower.
     ''' </summary>
     Private Sub ShowSharesOption(ByVal intIndex As Integer, ByVal pnlOption As Panel, ByVal ParamArray btnOptions() As Button)
         SelectedValue = btnOptions(0).Text
-        SelectedButtonIndex = intIndex
+        SelectedButtonIndex = If(_isCurrentUser, intIndex - 1, intIndex)
         For Each btnEach As Button In New Button() {ApplyButton, NextButton, BackButton, StartButton, StopButton, PauseButton, RetryButton}
             btnEach.BackColor = If(btnOptions.Contains(btnEach), SystemColors.Highlight, SystemColors.GradientInactiveCaption)
             btnEach.ForeColor = If(btnOptions.Contains(btnEach), SystemColors.HighlightText, SystemColors.ControlText)
