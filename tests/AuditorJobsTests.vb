@@ -87,10 +87,23 @@ Public Class AuditorJobsTests
     ''' Runs one ribbon task in the program's main window. The first form the job shows is handed
     ''' to drive (inside its modal loop). The main window is handed back.
     ''' </summary>
-    Private Function RunTask(ByVal strTask As String, ByVal drive As Action(Of Form)) As Form
-        ' The program's one main window (My.Forms.MainForm), which the report windows name.
+    Private Function RunTask(ByVal strTask As String, ByVal drive As Action(Of Form), Optional ByVal isAlsoKept As Func(Of Form, Boolean) = Nothing) As Form
+        Dim frmMain As Form = MainWindow()
+        RunAndDrive(frmMain, Sub() CObj(frmMain).RunRibbonTask(strTask), drive, isAlsoKept)
+        Return frmMain
+    End Function
+
+    ''' <summary>The program's one main window (My.Forms.MainForm), which the report windows name.</summary>
+    Private Shared Function MainWindow() As Form
         Dim objForms As Object = mShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
-        Dim frmMain As Form = objForms.GetType().GetProperty("MainForm").GetValue(objForms)
+        Return objForms.GetType().GetProperty("MainForm").GetValue(objForms)
+    End Function
+
+    ''' <summary>
+    ''' Runs act in the main window shown; the first form act shows is handed to drive. Forms that
+    ''' isAlsoKept keeps (a dialog the test drives itself) are not closed.
+    ''' </summary>
+    Private Sub RunAndDrive(ByVal frmMain As Form, ByVal act As Action, ByVal drive As Action(Of Form), Optional ByVal isAlsoKept As Func(Of Form, Boolean) = Nothing)
         Dim frmDriven As Form = Nothing
         frmMain.Show()
         Dim tmrDrive As New Timer With {.Interval = 300}
@@ -105,10 +118,9 @@ Public Class AuditorJobsTests
                                       Next
                                   End Sub
         tmrDrive.Start()
-        CloseDialogsWhile(Function(f) f Is frmMain OrElse frmDriven Is Nothing OrElse f Is frmDriven, Sub() CObj(frmMain).RunRibbonTask(strTask))
+        CloseDialogsWhile(Function(f) f Is frmMain OrElse frmDriven Is Nothing OrElse f Is frmDriven OrElse (isAlsoKept IsNot Nothing AndAlso isAlsoKept(f)), act)
         tmrDrive.Stop()
-        Return frmMain
-    End Function
+    End Sub
 
     Private Shared Function Scalar(ByVal strDbFile As String, ByVal strSql As String) As Object
         Dim objConnection As Object = CreateObject("ADODB.Connection")
@@ -128,6 +140,15 @@ Public Class AuditorJobsTests
         Assert.Equal(LocalShare, objInfo.SharedFolderList(0))
         Assert.Equal(LocalShare, Scalar(strDbFile, "Select [Folder Path] from [tblSharedFoldersList] where [ReportID] = '" & strReportID & "'"))
     End Sub
+
+    ''' <summary>Folders made for the test, as UNC paths of this computer ("\\.\..."), which MONO_IOMAP maps to them.</summary>
+    Private Function MakeFolders(ByVal ParamArray arrNames As String()) As String()
+        Dim strRoot As String = Path.GetDirectoryName(mDataFolder)
+        Return arrNames.Select(Function(strName)
+                                   Directory.CreateDirectory(Path.Combine(strRoot, strName))
+                                   Return "\\." & Path.Combine(strRoot, strName).Replace("/", "\")
+                               End Function).ToArray()
+    End Function
 
     Private Shared ReadOnly Property DataHandler As NTFSAuditorManager.DataHandler
         Get
@@ -149,13 +170,14 @@ Public Class AuditorJobsTests
                                                                     tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes.Find("Report211", False)(0)
                                                                     objInfo = Field(frmWizard, "_reportSelection")
                                                                     Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                                                    ' The domain tree (Active Directory, absent) as it lists an unexpanded domain.
+                                                                    CType(Field(frmWizard, "tvwSharedFolderListServers"), TreeView).Nodes.Add("WORKGROUP").Nodes.Add("", "", "torch")
+                                                                    Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
                                                                     ' The share is looked up on the network: absent here.
                                                                     CType(Field(frmWizard, "txtFolderPath"), TextBox).Text = LocalShare
                                                                     Call_(frmWizard, "AddFolder", Nothing, EventArgs.Empty)
                                                                     ' The row Add Folder makes once the share answers.
                                                                     Call_(frmWizard, "AddShareRow", Field(frmWizard, "grdFolders"), LocalShare, Field(frmWizard, "_selectedShares"), "WORKGROUP")
-                                                                    ' The domain tree (Active Directory, absent) as it lists an unexpanded domain.
-                                                                    CType(Field(frmWizard, "tvwSharedFolderListServers"), TreeView).Nodes.Add("WORKGROUP").Nodes.Add("", "", "torch")
                                                                     Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
                                                                 End Sub)
 
@@ -163,6 +185,36 @@ Public Class AuditorJobsTests
         ' The window fills its grid through OleDb (Jet), absent here: its query is run on the stored rows.
         Dim frmReport As Object = frmMain.MdiChildren.Single()
         Assert.Equal("\\localhost\data\hr", Scalar(frmReport.ReportDBName, frmReport.ReportViewerSQLQuery))
+    End Sub
+
+    ''' <summary>
+    ''' A folder report (201-220) runs server, then folders: two folders of this computer typed on
+    ''' the folder step reach the report, whose collector reads the ACL of each (refused here, logged).
+    ''' </summary>
+    <Fact>
+    Public Sub BuiltinPermissionReport_TakesTwoFoldersOnItsFolderStepAndReadsTheirAcls()
+        Dim arrFolders As String() = MakeFolders("hr", "sales")
+        Dim blnFolderStepShown As Boolean
+        Dim frmMain As Form = RunTask("BuitinPermissionsReport", Sub(frmWizard)
+                                                                    Dim tvwReports As TreeView = Field(frmWizard, "tvwBuiltinReport")
+                                                                    tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes.Find("Report211", False)(0)
+                                                                    Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                                                    CType(Field(frmWizard, "tvwSharedFolderListServers"), TreeView).Nodes.Add("WORKGROUP").Nodes.Add("", "", "torch")
+                                                                    Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                                                    blnFolderStepShown = CType(Field(frmWizard, "frFolders"), Control).Visible AndAlso CStr(Field(frmWizard, "lblInfo").Text) = "Step 3 of 3"
+                                                                    For Each strFolder As String In arrFolders
+                                                                        CType(Field(frmWizard, "txtFolderPath"), TextBox).Text = strFolder
+                                                                        Call_(frmWizard, "AddFolder", Nothing, EventArgs.Empty)
+                                                                    Next
+                                                                    Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                                                End Sub)
+
+        Assert.True(blnFolderStepShown)
+        Assert.Empty(mMessages)
+        Dim objInfo As BuiltinReportSelectionInfo = CObj(frmMain.MdiChildren.Single()).BRSelectionInfoObject
+        Assert.Equal(arrFolders, CType(objInfo.SharedFolderList, Object()).Take(objInfo.SharedFolderCounter).Cast(Of String)().ToArray())
+        Dim strLog As String = File.ReadAllText(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"))
+        Assert.True(strLog.Split(New String() {"GetFolderObjectPermissions"}, StringSplitOptions.None).Length - 1 >= 2)
     End Sub
 
     <Fact>
@@ -183,6 +235,47 @@ Public Class AuditorJobsTests
         ' The collector reads the share (absent here), so the window reports no rows.
         Dim frmReport As Object = frmMain.MdiChildren.Single()
         Assert.Equal("Status: Failed", frmReport.lblStatus.Text)
+    End Sub
+
+    ''' <summary>
+    ''' The vulnerability wizard's share dialog opens on "Select shares from server", whose OK asks
+    ''' for a server name; "Manually enter" shows the typed-path panel, whose share reaches the
+    ''' wizard's folder list.
+    ''' </summary>
+    <Fact>
+    Public Sub SecurityVulnerabilities_ShareDialogSwitchesPanelsAndAddsATypedShare()
+        Dim strFolder As String = MakeFolders("hr")(0)
+        Dim blnPanelsSwitched As Boolean
+        Dim lstFolderRows As New List(Of String)
+        Dim tmrDialog As New Timer With {.Interval = 50}
+        AddHandler tmrDialog.Tick, Sub()
+                                       Dim frmDialog As Form = Application.OpenForms.OfType(Of frmShareSelection)().FirstOrDefault(Function(f) f.Visible)
+                                       If frmDialog Is Nothing Then Exit Sub
+                                       tmrDialog.Stop()
+                                       Call_(frmDialog, "HandleOkClick", Nothing, EventArgs.Empty)
+                                       Call_(Field(frmDialog, "NextButton"), "OnClick", EventArgs.Empty)
+                                       blnPanelsSwitched = CType(Field(frmDialog, "ButtonPanel"), Control).Visible AndAlso Not CType(Field(frmDialog, "ShareListPanel"), Control).Visible
+                                       CType(Field(frmDialog, "SearchTextBox"), TextBox).Text = strFolder
+                                       Call_(frmDialog, "HandleAddFolderClick", Nothing, EventArgs.Empty)
+                                       ' The row Add makes once the share's domain answers (NetAPI, absent here).
+                                       Call_(frmDialog, "AddShareRow", Field(frmDialog, "ShareGrid"), strFolder, "WORKGROUP")
+                                       Call_(frmDialog, "HandleOkClick", Nothing, EventArgs.Empty)
+                                   End Sub
+        RunTask("SecurityVulnerabilities", Sub(frmWizard)
+                                               Dim tvwReports As TreeView = Field(frmWizard, "tvwSecurityReport")
+                                               tvwReports.SelectedNode = tvwReports.Nodes.Find("Report232", True)(0)
+                                               Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                               tmrDialog.Start()
+                                               Call_(frmWizard, "SharedFoldersGridCellClick", Nothing, New DataGridViewCellEventArgs(0, 0))
+                                               lstFolderRows.AddRange(CType(Field(frmWizard, "FolderGridView"), DataGridView).Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Value)))
+                                           End Sub, Function(f) TypeOf f Is frmShareSelection)
+
+        ' The server option's OK with no server; then Add of the typed path stops at its domain (NetAPI).
+        Assert.Equal("Enter a valid server name.", mMessages(0))
+        Assert.StartsWith("Unable to determine domain name", mMessages(1))
+        Assert.True(blnPanelsSwitched)
+        Assert.Contains(strFolder, lstFolderRows)
+        Assert.DoesNotContain("Enter the name of a server (All Shares)", lstFolderRows)
     End Sub
 
     ''' <summary>The power search job as a user runs it on a share of this computer, saving it under a name.</summary>
@@ -235,6 +328,50 @@ Public Class AuditorJobsTests
                                                     End Sub)
         Assert.Equal(New String() {"The DAC Reports can run on Windows 8, Windows Server 2012 and later version computers only."}, mMessages.ToArray())
         Assert.Empty(frmMain.MdiChildren)
+    End Sub
+
+    ''' <summary>
+    ''' A DAC folder report past the Windows-version gate (ShowDacReports lets only Windows 8 and
+    ''' Server 2012 through, so its steps past the gate are run here as it runs them): Finish with no
+    ''' folder asks for one; two folders added through Add on the folder step reach the report
+    ''' window, which collects them to the end (its collector hands them to 004's DAC folder walk).
+    ''' </summary>
+    <Fact>
+    Public Sub DacReports_TakeFoldersThroughAddFolderAndCollectThem()
+        Dim arrFolders As String() = MakeFolders("hr", "sales")
+        Dim frmMain As Form = MainWindow()
+        Dim objInfo As New BuiltinReportSelectionInfo With {.ReportCategory = "DAC Reports", .IspermissionReport = True, .IsSearchReport = True, .IsDialogCancelled = True}
+        Dim frmWizard As New frmDACWizardForPermission With {.BRSelectionInfoObject = objInfo}
+        Dim blnFolderStepShown As Boolean
+        Dim frmReport As frmManagerReport = Nothing
+        RunAndDrive(frmMain, Sub()
+                           frmWizard.ShowDialog()
+                           If Not objInfo.IsDialogCancelled Then
+                               frmReport = New frmManagerReport With {.BRSelectionInfoObject = objInfo, .MdiParent = frmMain}
+                               frmReport.Show()
+                               frmReport.Collect(False)
+                           End If
+                       End Sub,
+              Sub(frmDriven)
+                  Dim tvwReports As TreeView = Field(frmDriven, "tvwBuiltinReport")
+                  tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes.Find("Report216", False)(0)
+                  Call_(frmDriven, "GoToNextStep", Nothing, EventArgs.Empty)
+                  blnFolderStepShown = CType(Field(frmDriven, "frFolders"), Control).Visible
+                  Call_(frmDriven, "GoToNextStep", Nothing, EventArgs.Empty)
+                  For Each strFolder As String In arrFolders
+                      CType(Field(frmDriven, "txtFolderPath"), TextBox).Text = strFolder
+                      Call_(frmDriven, "AddFolder", Nothing, EventArgs.Empty)
+                  Next
+                  Call_(frmDriven, "GoToNextStep", Nothing, EventArgs.Empty)
+              End Sub)
+
+        Assert.True(blnFolderStepShown)
+        Assert.Equal(New String() {"Select atleast one shared Folder"}, mMessages.ToArray())
+        Assert.Equal(arrFolders, CType(frmReport.BRSelectionInfoObject.SharedFolderList, Object()).Cast(Of String)().ToArray())
+        Assert.Equal("Status: Success", CStr(Field(frmReport, "StatusLabel").Text))
+        Dim strLog As String = File.ReadAllText(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"))
+        Assert.DoesNotContain("CollectAsync", strLog)
+        Assert.Contains("GetShareDACpermissionsforfolder", strLog)
     End Sub
 
     <Fact>
