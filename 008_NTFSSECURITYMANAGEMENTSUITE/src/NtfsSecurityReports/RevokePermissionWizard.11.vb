@@ -486,9 +486,27 @@ Partial Friend Class RevokePermissionWizard
                 If Not objRow.IsNewRow AndAlso Not ISEmpty(objRow.Cells(0).Value & "") AndAlso CStr(objRow.Cells(0).Value) <> "Click here to add shared folder" Then .SharedFolderList.Add(Trim(objRow.Cells(0).Value))
             Next
             If DailyRadioButton.Checked Then CollectReplaceUsers()
-            .RemoveAllAccount = OnceRadioButton.Checked Or FolderModeRadioButton.Checked
+            .RemoveAllAccount = FolderModeRadioButton.Checked
             .RemoveSelectedAccount = DailyRadioButton.Checked
             .RemoveOrphanedAccount = ScheduleRadioButton.Checked
+            .RemoveoptionAllAccount = OnceRadioButton.Checked
+            .RemoveoptionselectedAccount = DailyRadioButton.Checked
+            .RemoveallPermissionsEntry = WeeklyRadioButton.Checked
+            .RemoveselectedPermissionsEntry = MonthlyRadioButton.Checked
+            .ExactMatch = InheritPermissionsCheckBox.Checked
+            .SelectedAceTypeList = GetSelectedAceType()
+            ' The replacement's Allow/Deny choice is the ACE option; otherwise the history takes the type from the list.
+            .SelectedAceTypes = If(RevokeMode = 2, If(OptDenyAccess.Checked, OptDenyAccess, OptAllowAccess).Text.Replace("&", ""), Nothing)
+            ' Apply onto: the replacement's scope, else the folder, its sub-folders and/or files as checked.
+            .SelectedApplyonto = If(RevokeMode = 2, CboScope.Text, CStr(CboScope.Items(If(ReadOnlyCheckBox.Checked, If(AuditCheckBox.Checked, 1, 2), If(AuditCheckBox.Checked, 3, 0)))))
+            .SelectedOptions = New List(Of String) From {If(FolderModeRadioButton.Checked, FolderModeRadioButton, If(AccountModeRadioButton.Checked, AccountModeRadioButton, OptInherit)).Text.Replace("&", "")}
+            If AccountModeRadioButton.Checked Then
+                .SelectedOptions.Add(If(OnceRadioButton.Checked, OnceRadioButton, If(ScheduleRadioButton.Checked, ScheduleRadioButton, DailyRadioButton)).Text.Replace("&", ""))
+                .SelectedOptions.Add(If(WeeklyRadioButton.Checked, WeeklyRadioButton, MonthlyRadioButton).Text.Replace("&", ""))
+            End If
+            For Each objOption As CheckBox In {InheritPermissionsCheckBox, ReadOnlyCheckBox, AuditCheckBox}
+                If objOption.Checked Then .SelectedOptions.Add(objOption.Text.Replace("&", ""))
+            Next
             .OrphanedSID = SelectedOrphanedSID
             .ApplySubDirs = ReadOnlyCheckBox.Checked
             .ApplySubFiles = AuditCheckBox.Checked
@@ -497,6 +515,21 @@ Partial Friend Class RevokePermissionWizard
             .IsDialogCancelled = False
         End With
     End Sub
+
+    ''' <summary>The access control types of the permissions to revoke: Both, Allow or Deny, as 020 reads them.</summary>
+    Private Function GetSelectedAceType() As List(Of String)
+        Dim lstTypes As New List(Of String)
+        If MonthlyRadioButton.Checked Then
+            If IncludeSubfoldersCheckBox.Checked And AllowInheritCheckBox.Checked Then
+                lstTypes.Add("Both")
+            ElseIf IncludeSubfoldersCheckBox.Checked Then
+                lstTypes.Add(IncludeSubfoldersCheckBox.Text.Replace("&", ""))
+            ElseIf AllowInheritCheckBox.Checked Then
+                lstTypes.Add(AllowInheritCheckBox.Text.Replace("&", ""))
+            End If
+        End If
+        Return lstTypes
+    End Function
 
     ''' <summary>Finish for a search not saved yet: as SaveSearch under the report's name.</summary>
     Private Sub AddSearch(ByVal strReportID As String, ByRef objGrid As DataGridView, ByRef objTree As TreeView, ByVal strReportName As String)
