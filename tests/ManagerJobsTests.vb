@@ -319,6 +319,39 @@ Public Class ManagerJobsTests
         Assert.Contains("frmOrphanedSID-GetOrphanedSID" & vbTab & "5" & vbTab & "Operation is not supported on this platform.", File.ReadAllText(Path.Combine(mDataFolder, "PelveraNTFSSecurityManagementSuiteErrorLog.Log")))
     End Sub
 
+    <Fact>
+    Public Sub Revoke_SelectedAccountsAndPermissionsReachTheRemovalWithTheirAccessTypeAndScope()
+        Dim strShare2 As String = mShare & "2"
+        Directory.CreateDirectory(strShare2)
+        Dim objRevoke As New Dictionary(Of String, Action(Of Form)) From {
+            {"RevokePermissionWizard", Sub(frmWizard As Form)
+                                           CType(Field(frmWizard, "AccountModeRadioButton"), RadioButton).Checked = True
+                                           Click(frmWizard, "cmdCancel")
+                                           CType(Field(frmWizard, "SourceGrid"), DataGridView).Rows.Add(mShare, "", "")
+                                           CType(Field(frmWizard, "SourceGrid"), DataGridView).Rows.Add(strShare2, "", "")
+                                           CType(Field(frmWizard, "ReadOnlyCheckBox"), CheckBox).Checked = True
+                                           Click(frmWizard, "cmdCancel")
+                                           CType(Field(frmWizard, "DailyRadioButton"), RadioButton).Checked = True
+                                           CType(Field(frmWizard, "TargetGrid"), DataGridView).Rows.Add("Everyone")
+                                           CType(Field(frmWizard, "TargetGrid"), DataGridView).Rows.Add("builtin\users")
+                                           Click(frmWizard, "cmdCancel")
+                                           CType(Field(frmWizard, "MonthlyRadioButton"), RadioButton).Checked = True
+                                           CType(Field(frmWizard, "CheckableFolderTree"), TreeView).Nodes(0).Checked = True
+                                           CType(Field(frmWizard, "IncludeSubfoldersCheckBox"), CheckBox).Checked = True
+                                           NextToFinish(frmWizard, "cmdCancel")
+                                       End Sub}}
+        Dim strSummary As String = String.Join("", RunTask("RevokePermissions", objRevoke))
+        Dim strHistory As String = HistoryTexts("PermissionsHistory")
+
+        Assert.Contains("Accounts: Everyone, builtin\users" & vbCrLf & "Permissions: Full Control" & vbCrLf & "Access types: Allow" & vbCrLf & "Apply onto: This folder and subfolders", strSummary)
+        ' Both folders (and the sub-folder) reached 020's removal of the selected accounts' entries, refused at the ACL.
+        Dim strErrors As String = File.ReadAllText(Path.Combine(mDataFolder, "PelveraNTFSSecurityManagementSuiteErrorLog.Log"))
+        Assert.True(Regex.Matches(strErrors, "Permission Manager-RemoveDirectorySelectedAccounts\t\d+\tOperation is not supported on this platform").Count >= 3)
+        Assert.Contains("Folder\File path:" & vbCrLf & "   " & mShare & vbCrLf & "   " & strShare2, ActivityLog())
+        Assert.Contains("|Everyone, builtin\users|", strHistory)
+        Assert.Contains("|Allow|This folder and subfolders|", strHistory)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         DisposeOpenForms(mShell)
     End Sub
