@@ -65,9 +65,10 @@ Partial Public Class frmManageSharePermissionWizard
                                     rs("Account Name").Value = row1.Cells(0).Value
                                     rs("Permissions").Value = permission
                                     rs("Access Type").Value = accessType
-                                    ' The local path comes from the account row's Tag, not from
-                                    ' the share row.
-                                    rs("Share Local Path").Value = row1.Cells(0).Tag
+                                    ' The share's local path, from the share's entries (as for
+                                    ' removals); empty when none is known, never Null, as the
+                                    ' evaluator reads it as text.
+                                    rs("Share Local Path").Value = (From aceInfo In _aceInformationList Where aceInfo.SharePath = row.Cells(0).Value AndAlso Not mGlob.ISEmpty(aceInfo.ShareLocalPath) Select aceInfo.ShareLocalPath).FirstOrDefault() & ""
                                     rs("SID").Value = accountsid
                                     rs.Update()
                                 End If
