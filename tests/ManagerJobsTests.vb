@@ -252,14 +252,17 @@ Public Class ManagerJobsTests
 
     <Fact>
     Public Sub SharePermissions_TheSharesAccountsAndRuleAreStoredForTheEvaluator()
-        Dim strShare As String = "\\" & Environment.MachineName & "\Share"
+        Dim lstShares As New List(Of String) From {"\\" & Environment.MachineName & "\Share", "\\" & Environment.MachineName & "\Share2"}
         Dim objShare As New Dictionary(Of String, Action(Of Form)) From {
             {"frmManageSharePermissionWizard", Sub(frmWizard As Form)
                                                    Dim objShares As DataGridView = CType(Field(frmWizard, "_shareFoldersGrid"), DataGridView)
-                                                   objShares.Rows(objShares.Rows.Add(strShare)).Tag = Environment.UserDomainName
+                                                   For Each strShare As String In lstShares
+                                                       objShares.Rows(objShares.Rows.Add(strShare)).Tag = Environment.UserDomainName
+                                                   Next
                                                    Click(frmWizard, "cmdNext")
                                                    CType(Field(frmWizard, "_modifyRadio"), RadioButton).Checked = True
                                                    CType(Field(frmWizard, "_selectedFoldersGrid"), DataGridView).Rows.Add("Everyone", "Group", "")
+                                                   CType(Field(frmWizard, "_selectedFoldersGrid"), DataGridView).Rows.Add("builtin\users", "Group", "")
                                                    CType(Field(frmWizard, "_inheritanceComboBox"), ComboBox).SelectedItem = "Allow"
                                                    CType(Field(frmWizard, "_appliesToComboBox"), ComboBox).SelectedItem = "Read"
                                                    CType(Field(frmWizard, "_domainComboBox"), ComboBox).SelectedIndex = 2
@@ -267,18 +270,18 @@ Public Class ManagerJobsTests
                                                End Sub}}
         RunTask("ManageSharePermissions", objShare)
 
-        ' The job as 011's evaluator (started next by the main window) reads it.
+        ' The job as 011's evaluator (started next by the main window) reads it: the shares, then each share's accounts to add.
         Dim objDatabase As Type = GetType(NTFS_Permission_Evaluator.FrmPermission).Assembly.GetType("NtfsShareEvaluator.SharePermissionDatabase")
         Dim objArgs As Object() = {New List(Of ACE_Information), Nothing}
         objDatabase.GetMethod("ReadSpecifiedSharesFromDB").Invoke(Nothing, objArgs)
         Assert.Equal("Add New Accounts", objArgs(1))
-        Assert.Equal(strShare, Assert.Single(CType(objArgs(0), List(Of ACE_Information))).SharePath)
-        ' The account to add (its domain and the share's local path come from the share's WMI data, absent here).
-        Dim cn As Object = CreateObject("ADODB.Connection")
-        Assert.True(mGlob.OpenConnection(cn, mGlob.CurrentPath("SharePermissionManager.dat", True)))
-        Dim rs As Object = cn.Execute("Select * from [tblAddedAccountsList]")
-        Assert.Equal({strShare, "Everyone", "Read", "Allow"}, {rs("Share Path").Value, rs("Account Name").Value, rs("Permissions").Value, rs("Access Type").Value})
-        mGlob.CloseConnection(cn)
+        Assert.Equal(lstShares, CType(objArgs(0), List(Of ACE_Information)).Select(Function(a) a.SharePath))
+        For Each strShare As String In lstShares
+            Dim objAccounts As Object() = {Environment.MachineName, strShare, New List(Of ACE_Information)}
+            objDatabase.GetMethod("GetSelectedAccountsFromDB").Invoke(Nothing, objAccounts)
+            ' The accounts to add (their domain and the share's local path come from the share's WMI data, absent here).
+            Assert.Equal({"Everyone|Read|True", "builtin\users|Read|True"}, CType(objAccounts(2), List(Of ACE_Information)).Select(Function(a) a.UserName & "|" & a.Permission & "|" & a.AllowORDeny))
+        Next
     End Sub
 
     <Fact>
