@@ -432,7 +432,7 @@ Partial Public Class frmReplacePermissionsWizard
             CancelButton.Text = "&Next"
             SelectAllButton.Enabled = False
             CancelButton.Enabled = False
-            _domainIndex = 3
+            _domainIndex = 4
             ' _currentStep must be set before UpdateWizardBanner, because the banner text branches
             ' on it.
             _currentStep = 1
@@ -671,7 +671,7 @@ Errhandler:
         ElseIf _currentStep = 1 Then
             If lngReportNo > 200 And lngReportNo < 300 Then
                 If lngReportNo > 220 Then
-                    lblBanner.Text = "Step 1 of 3: Configure shared folder-list"
+                    lblBanner.Text = "Step 1 of 4: Configure shared folder-list"
                     StatusLabel.Text = _sharedFoldersHint
                     ' Steps 1 to 4 decide whether the replace labels are shown. Steps 11, 51, 44,
                     ' 41, 5 and 7 leave them as they were.
@@ -685,7 +685,7 @@ Errhandler:
                 If lngReportNo > 220 Then
                     lblreplace.Visible = False
                     lblreplacewith.Visible = True
-                    lblBanner.Text = "Step 2 of 3: Configure User/Group Account(s)"
+                    lblBanner.Text = "Step 2 of 4: Configure User/Group Account(s)"
                     StatusLabel.Text = "Use the link ‘Click here to add user or group accounts’ to add Users and Groups to view the permissions on files/folders."
                     ' This note is shown only on step 2. Steps 3 and 4 hide it again, and step 3
                     ' also clears its text.
@@ -710,8 +710,8 @@ Errhandler:
             If lngReportNo > 200 And lngReportNo < 300 Then
                 If lngReportNo > 220 Then
                     lblreplacewith.Visible = False
-                    lblBanner.Text = "Step 4 of 6: Select Access control type and Permissions"
-                    StatusLabel.Text = "Select the access control type and permissions to assign for the selected replacement account(s) in the selected shared folder(s)/file(s)."
+                    lblBanner.Text = "Step 4 of 4: Selection Summary"
+                    StatusLabel.Text = "Shows the details of all inputs provided in the wizard."
                 End If
             Else
                 lblBanner.Text = "Step 2 of 7: Select Shared Folder(s)"
@@ -727,8 +727,8 @@ Errhandler:
         ElseIf _currentStep = 3 Then
             If lngReportNo > 200 And lngReportNo < 300 Then
                 If lngReportNo > 220 Then
-                    lblBanner.Text = "Step 3 of 3: Selection Summary"
-                    StatusLabel.Text = "Shows the details of all inputs provided in the wizard."
+                    lblBanner.Text = "Step 3 of 4: Save as Template (Optional)"
+                    StatusLabel.Text = "Enter a name and description to save the input settings as a template. You may reuse this template later."
                     lblreplacewith.Visible = False
                     lblreplacewith.Text = String.Empty
                 End If

@@ -99,6 +99,13 @@ Partial Public Class frmReplacePermissionsWizard
                 AccountsGrid.ClearSelection()
 
             ElseIf _currentStep = 3 Then
+                ' The template name and description (optional), which Finish reads.
+                Me.TargetPanel.Visible = True
+                Me.OptionsPanel.Visible = False
+                Me.SummaryPanel.Visible = False
+                Me.ListPanel.Visible = False
+                Me.TargetPanel.BringToFront()
+            ElseIf _currentStep = 4 Then
                 ' The summary is loaded before the panel is shown, so it reflects the choices made
                 ' on the earlier steps.
                 LoadSelectionSummary()
