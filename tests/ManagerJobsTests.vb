@@ -195,8 +195,8 @@ Public Class ManagerJobsTests
     End Sub
 
     ''' <summary>
-    ''' The copy-account wizard: a folder, Everyone's permissions copied to builtin\users. Finish with a
-    ''' template name saves the template and Close leaves without applying it.
+    ''' The copy-account wizard: a folder, Everyone's permissions copied to builtin\users, the template
+    ''' name on its step 3. Finish with a template name saves the template and Close leaves without applying it.
     ''' </summary>
     Private Function ReplaceWizard(ByVal strTemplate As String) As Dictionary(Of String, Action(Of Form))
         Return New Dictionary(Of String, Action(Of Form)) From {
@@ -208,6 +208,7 @@ Public Class ManagerJobsTests
                                                 CType(Field(frmWizard, "AccountsGrid"), DataGridView).Rows.Add("builtin\users", "Group", "")
                                                 Click(frmWizard, "CancelButton")
                                                 CType(Field(frmWizard, "TargetTextBox"), TextBox).Text = strTemplate
+                                                Click(frmWizard, "CancelButton")
                                                 Click(frmWizard, "CancelButton")
                                                 If strTemplate <> "" Then Click(frmWizard, "NextButton")
                                             End Sub}}
