@@ -186,9 +186,22 @@ Partial Friend Class GrantPermissionWizard
 
     ''' <summary>
     ''' Finish: the selection object gets the folders, accounts, permissions, access type, scope and
-    ''' the assignment and inheritance rules, and the run is no longer cancelled.
+    ''' the assignment and inheritance rules. Run now: the run is no longer cancelled. Run later: the
+    ''' task is stored for the scheduled runner instead and nothing is applied now.
     ''' </summary>
     Private Sub FinishWizard()
+        CollectChoices()
+        If rdobtnSchedulelater.Checked Then
+            If Not ScheduleGrantTask() Then Exit Sub
+        Else
+            _permissionInfo.IsDialogCancelled = False
+        End If
+        _isFinished = True
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.Close()
+    End Sub
+
+    Private Sub CollectChoices()
         With _permissionInfo
             .SharedFolderList = GridColumnValues(grdFolders)
             .SelectedAccounts = GridColumnValues(grdSelectedAccounts)
@@ -206,11 +219,114 @@ Partial Friend Class GrantPermissionWizard
             .CopyInheritance = RecursiveCheckBox.Checked And DenyRadioButton.Checked And CustomRadioButton.Checked
             .RemoveInheritance = RecursiveCheckBox.Checked And DenyRadioButton.Checked And EveryoneRadioButton.Checked
             .SearchReportName = SearchReportName
-            .IsDialogCancelled = False
         End With
-        _isFinished = True
-        Me.DialogResult = System.Windows.Forms.DialogResult.OK
-        Me.Close()
+    End Sub
+
+    ''' <summary>Run later: the task runs as the current user unless another account is given.</summary>
+    Private Sub rdobtnSchedulelater_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rdobtnSchedulelater.CheckedChanged
+        If rdobtnSchedulelater.Checked And ISEmpty(txtRunas.Text) Then txtRunas.Text = Environment.UserDomainName & "\" & Environment.UserName
+    End Sub
+
+    ''' <summary>
+    ''' Save As Template...: the choices are stored under the name asked for in the template tables
+    ''' Saved Templates lists (tblGrantSearchReports and the tblGrant settings), and the run is
+    ''' recorded under that name.
+    ''' </summary>
+    Private Sub btnSavetemplate_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSavetemplate.Click
+        Dim strName As String = Trim(InputBox("Template name:", mVariables.GStr_MsgCap))
+        If strName = "" Then Exit Sub
+        If ReportHelpers.LoadSavedReportsforGrant(PERMISSION_MANAGER).ContainsKey(strName) Then
+            MsgBox("Template already exists.", MsgBoxStyle.Information, mVariables.GStr_MsgCap)
+            Exit Sub
+        End If
+        CollectChoices()
+        Dim strTables() As String = {"SharedFoldersList", "AccountsList", "SelectedPermissions", "SelectedAceTypes", "SelectedApplyontoOption", "SelectedApplyRules"}
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+            SaveGrantSettings(GObj_DataHandler.DbName(PERMISSION_MANAGER), "", strName, "tblGrantSearchReports", "[Description]", "", "tblGrant", strTables, "[Name]")
+        Else
+            SaveGrantSettings(GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER), "PermissionManager", strName, "tblGrantSearchReports", "[Description]", "", "tblGrant", strTables, "[Name]")
+        End If
+        SearchReportName = strName
+    End Sub
+
+    ''' <summary>
+    ''' Run later: the task is stored under its name in the manager's task database, where the
+    ''' scheduled runner (NTFSManagerSchedule.exe, given the name) reads it: tblScheduleMain (kind
+    ''' "Grant Permissions"), tblManagerScheduledReports (its CSV report in the export folder) and
+    ''' the tblManager settings; Schedules.XML names its back end. It is then registered with the
+    ''' Task Scheduler to start the runner (a refusal is shown and logged).
+    ''' </summary>
+    Private Function ScheduleGrantTask() As Boolean
+        Dim strTaskName As String = Trim(TxtTaskName.Text)
+        If ISEmpty(strTaskName) Then
+            MsgBox("Enter a task name.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
+            Return False
+        End If
+        Dim strTables() As String = {"SharedFoldersList", "AccountsList", "Permissions", "AceTypes", "ApplyontoOption", "SelectedApplyRules"}
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+            SaveGrantSettings(Gobj_Manager_DataHandler.DbName(MANAGER_INFO_DB), "", strTaskName, "tblScheduleMain", "[TaskType]", GRANT_PERMISSIONS, "tblManager", strTables, "[Permissions]")
+            CheckandCreateTaskSettings(CurrentPath("Schedules.XML", True), strTaskName, "MDB", False)
+        Else
+            SaveGrantSettings(ADConnectionManager.GetSQLDBName, ADConnectionManager.GetSQLTablesName & "Info", strTaskName, "tblScheduleMain", "[TaskType]", GRANT_PERMISSIONS, "tblManager", strTables, "[Permissions]")
+            CheckandCreateTaskSettings(CurrentPath("Schedules.XML", True), strTaskName, "SQL", ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.ALREADY_EXISTS)
+        End If
+        ReportHelpers.SaveScheduledTask(strTaskName, Trim(txtRunas.Text), "", cboScheduleTask.Text, Today.Add(dtpStartTime.Value.TimeOfDay), 1, "", mGlob.MANAGER_SCHEDULER_NAME)
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' The choices under a name, its earlier rows replaced: the name's row in strMainTable (its
+    ''' column strMainColumn holding strMainValue), then strPrefix and each of strTables in this
+    ''' order: folders, accounts, permissions (column strPermissionColumn), access type, Apply onto
+    ''' (Mode "Y" when only this container), assignment rules ("Y"/"N"). A task (tblManager) also
+    ''' gets its report row in tblManagerScheduledReports.
+    ''' </summary>
+    Private Sub SaveGrantSettings(ByVal strDBName As String, ByVal strSQLPrefix As String, ByVal strName As String, ByVal strMainTable As String, ByVal strMainColumn As String, ByVal strMainValue As String, ByVal strPrefix As String, ByVal strTables() As String, ByVal strPermissionColumn As String)
+        Dim objConn As Object = Nothing
+        Dim blnOpen As Boolean
+        Dim strInsert As String = "INSERT INTO [" & strSQLPrefix & "{0}] ({1}) VALUES ({2})"
+        ' The grant report, as the manager names it (019's GetReportName) and the runner reads it.
+        Const GRANT_REPORT_ID As String = "Report211"
+        Try
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                objConn = CreateObject("ADODB.Connection")
+                blnOpen = ReportHelpers.OpenConnection(objConn, strDBName)
+            Else
+                blnOpen = ReportHelpers.OpenDBConnectionEx(objConn, strDBName)
+            End If
+            If Not blnOpen Then Exit Sub
+            Dim lstTables As New List(Of String) From {strMainTable}
+            For Each strTable As String In strTables
+                lstTables.Add(strPrefix & strTable)
+            Next
+            If strPrefix = "tblManager" Then lstTables.Add("tblManagerScheduledReports")
+            For Each strTable As String In lstTables
+                ReportHelpers.ExecuteTaskSQL(objConn, "DELETE FROM [" & strSQLPrefix & strTable & "] WHERE [TaskName] = ?", strName)
+            Next
+            ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strMainTable, "[TaskName], " & strMainColumn, "?, ?"), strName, strMainValue)
+            With _permissionInfo
+                For Each strFolder As String In .SharedFolderList
+                    Dim strServer As String = String.Empty
+                    mGlob.GetComputerNameFromUncPath(strFolder, strServer)
+                    ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix & strTables(0), "[TaskName], [ReportID], [ServerName], [Folder Path]", "?, ?, ?, ?"), strName, GRANT_REPORT_ID, strServer, strFolder)
+                Next
+                For Each objRow As DataGridViewRow In grdSelectedAccounts.Rows
+                    If .SelectedAccounts.Contains(Trim(objRow.Cells(0).Value & "")) Then ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix & strTables(1), "[TaskName], [ReportID], [ServerName], [Account Name]", "?, ?, ?, ?"), strName, GRANT_REPORT_ID, objRow.Tag & "", Trim(objRow.Cells(0).Value))
+                Next
+                For Each strPermission As String In .ApplyPermissions
+                    ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix & strTables(2), "[TaskName], " & strPermissionColumn, "?, ?"), strName, strPermission)
+                Next
+                ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix & strTables(3), "[TaskName], [Name]", "?, ?"), strName, .SelectedAceTypes)
+                ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix & strTables(4), "[TaskName], [Name], [Mode]", "?, ?, ?"), strName, .SelectedApplyonto, IIf(.ApplyImmediate, "Y", "N"))
+                ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix & strTables(5), "[TaskName], [ResetAllAccountMode], [ResetExistAccountMode], [ModifyExistAccountMode], [RemoveExplicitAccount], [IncludeDescendants], [AllowInheritance], [CopyInheritance], [RemoveInheritance]", "?, ?, ?, ?, ?, ?, ?, ?, ?"), strName, _
+                    IIf(.ResetAllPermissions, "Y", "N"), IIf(.ResetExistAccPermissions, "Y", "N"), IIf(.AddwithExistAccPermissions, "Y", "N"), IIf(.RemoveChildExplicity, "Y", "N"), IIf(.IncludeDescendants, "Y", "N"), IIf(.AllowInheritance, "Y", "N"), IIf(.CopyInheritance, "Y", "N"), IIf(.RemoveInheritance, "Y", "N"))
+            End With
+            If strPrefix = "tblManager" Then ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, "tblManagerScheduledReports", "[TaskName], [Report Name], [Export], [Export Path], [Export Format]", "?, ?, ?, ?, ?"), strName, GRANT_REPORT_ID, "Y", CurrentPath("Export", True), "CSV")
+        Catch ex As Exception
+            WriteToLog(Err.Number, Err.Description, _wizardFormKey, "SaveGrantSettings")
+        Finally
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then ReportHelpers.CloseConnection(objConn) Else ReportHelpers.CloseDBConnectionEx(objConn)
+        End Try
     End Sub
 
     ''' <summary>Adds the typed UNC path of a shared folder or file (evaluation: five folders).</summary>

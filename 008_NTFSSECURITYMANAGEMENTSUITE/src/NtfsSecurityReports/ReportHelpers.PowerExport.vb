@@ -5,19 +5,19 @@ Partial Module ReportHelpers
 
     ''' <summary>
     ''' Registers a Power Export task with the Task Scheduler (021's PelveraTaskScheduler): the
-    ''' scheduled report runner (005, which reads the task name from its command line) under the
+    ''' scheduled report runner (005, or strRunner, which reads the task name from its command line) under the
     ''' run-as account, on the schedule chosen on the wizard's schedule page. "Daily" and "Weekly"
     ''' keep their interval and days; the other kinds run once at the start time. A refusal is
     ''' logged and shown, and gives False.
     ''' </summary>
-    Public Function SaveScheduledTask(ByVal strTaskName As String, ByVal strRunAs As String, ByVal strPassword As String, ByVal strScheduleType As String, ByVal dtStart As Date, ByVal iInterval As Integer, ByVal strWeekDays As String) As Boolean
+    Public Function SaveScheduledTask(ByVal strTaskName As String, ByVal strRunAs As String, ByVal strPassword As String, ByVal strScheduleType As String, ByVal dtStart As Date, ByVal iInterval As Integer, ByVal strWeekDays As String, Optional ByVal strRunner As String = mGlob.SCHEDULER_NAME) As Boolean
         Dim objTrigger As New PelveraTaskScheduler.ScheduleTrigger With {.EnableSchedule = True, .StartDateTime = dtStart, .DaysInterval = iInterval, .WeeksInterval = iInterval, .SelectedWeekDays = strWeekDays}
         Select Case strScheduleType
             Case "Daily" : objTrigger.ScheduleRunType = PelveraTaskScheduler.ScheduleTaskRunType.Daily
             Case "Weekly" : objTrigger.ScheduleRunType = PelveraTaskScheduler.ScheduleTaskRunType.Weekly
             Case Else : objTrigger.ScheduleRunType = PelveraTaskScheduler.ScheduleTaskRunType.Once
         End Select
-        Dim objAction As New PelveraTaskScheduler.ScheduleTaskAction With {.ActionType = PelveraTaskScheduler.ScheduleTaskActionType.StartProgram, .ScheduleTaskRunnerAbsolutePath = Application.StartupPath & "\" & mGlob.SCHEDULER_NAME, .ScheduleTaskRunnerArguments = strTaskName}
+        Dim objAction As New PelveraTaskScheduler.ScheduleTaskAction With {.ActionType = PelveraTaskScheduler.ScheduleTaskActionType.StartProgram, .ScheduleTaskRunnerAbsolutePath = Application.StartupPath & "\" & strRunner, .ScheduleTaskRunnerArguments = strTaskName}
         Dim objSettings As New PelveraTaskScheduler.ScheduleTaskSettings With {.ScheduleTaskName = strTaskName, .UserName = strRunAs, .Password = strPassword, .EnableSchedule = True, _
             .Triggers = New List(Of PelveraTaskScheduler.ScheduleTrigger) From {objTrigger}, .Actions = New List(Of PelveraTaskScheduler.ScheduleTaskAction) From {objAction}}
         Dim strError As String = String.Empty
