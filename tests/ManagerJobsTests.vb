@@ -195,8 +195,8 @@ Public Class ManagerJobsTests
     End Sub
 
     ''' <summary>
-    ''' The copy-account wizard: a folder, Everyone's permissions copied to builtin\users. Finish with a
-    ''' template name saves the template and Close leaves without applying it.
+    ''' The copy-account wizard: a folder, Everyone's permissions copied to builtin\users, the template
+    ''' name on its step 3. Finish with a template name saves the template and Close leaves without applying it.
     ''' </summary>
     Private Function ReplaceWizard(ByVal strTemplate As String) As Dictionary(Of String, Action(Of Form))
         Return New Dictionary(Of String, Action(Of Form)) From {
@@ -208,6 +208,7 @@ Public Class ManagerJobsTests
                                                 CType(Field(frmWizard, "AccountsGrid"), DataGridView).Rows.Add("builtin\users", "Group", "")
                                                 Click(frmWizard, "CancelButton")
                                                 CType(Field(frmWizard, "TargetTextBox"), TextBox).Text = strTemplate
+                                                Click(frmWizard, "CancelButton")
                                                 Click(frmWizard, "CancelButton")
                                                 If strTemplate <> "" Then Click(frmWizard, "NextButton")
                                             End Sub}}
@@ -252,14 +253,17 @@ Public Class ManagerJobsTests
 
     <Fact>
     Public Sub SharePermissions_TheSharesAccountsAndRuleAreStoredForTheEvaluator()
-        Dim strShare As String = "\\" & Environment.MachineName & "\Share"
+        Dim lstShares As New List(Of String) From {"\\" & Environment.MachineName & "\Share", "\\" & Environment.MachineName & "\Share2"}
         Dim objShare As New Dictionary(Of String, Action(Of Form)) From {
             {"frmManageSharePermissionWizard", Sub(frmWizard As Form)
                                                    Dim objShares As DataGridView = CType(Field(frmWizard, "_shareFoldersGrid"), DataGridView)
-                                                   objShares.Rows(objShares.Rows.Add(strShare)).Tag = Environment.UserDomainName
+                                                   For Each strShare As String In lstShares
+                                                       objShares.Rows(objShares.Rows.Add(strShare)).Tag = Environment.UserDomainName
+                                                   Next
                                                    Click(frmWizard, "cmdNext")
                                                    CType(Field(frmWizard, "_modifyRadio"), RadioButton).Checked = True
                                                    CType(Field(frmWizard, "_selectedFoldersGrid"), DataGridView).Rows.Add("Everyone", "Group", "")
+                                                   CType(Field(frmWizard, "_selectedFoldersGrid"), DataGridView).Rows.Add("builtin\users", "Group", "")
                                                    CType(Field(frmWizard, "_inheritanceComboBox"), ComboBox).SelectedItem = "Allow"
                                                    CType(Field(frmWizard, "_appliesToComboBox"), ComboBox).SelectedItem = "Read"
                                                    CType(Field(frmWizard, "_domainComboBox"), ComboBox).SelectedIndex = 2
@@ -267,18 +271,18 @@ Public Class ManagerJobsTests
                                                End Sub}}
         RunTask("ManageSharePermissions", objShare)
 
-        ' The job as 011's evaluator (started next by the main window) reads it.
+        ' The job as 011's evaluator (started next by the main window) reads it: the shares, then each share's accounts to add.
         Dim objDatabase As Type = GetType(NTFS_Permission_Evaluator.FrmPermission).Assembly.GetType("NtfsShareEvaluator.SharePermissionDatabase")
         Dim objArgs As Object() = {New List(Of ACE_Information), Nothing}
         objDatabase.GetMethod("ReadSpecifiedSharesFromDB").Invoke(Nothing, objArgs)
         Assert.Equal("Add New Accounts", objArgs(1))
-        Assert.Equal(strShare, Assert.Single(CType(objArgs(0), List(Of ACE_Information))).SharePath)
-        ' The account to add (its domain and the share's local path come from the share's WMI data, absent here).
-        Dim cn As Object = CreateObject("ADODB.Connection")
-        Assert.True(mGlob.OpenConnection(cn, mGlob.CurrentPath("SharePermissionManager.dat", True)))
-        Dim rs As Object = cn.Execute("Select * from [tblAddedAccountsList]")
-        Assert.Equal({strShare, "Everyone", "Read", "Allow"}, {rs("Share Path").Value, rs("Account Name").Value, rs("Permissions").Value, rs("Access Type").Value})
-        mGlob.CloseConnection(cn)
+        Assert.Equal(lstShares, CType(objArgs(0), List(Of ACE_Information)).Select(Function(a) a.SharePath))
+        For Each strShare As String In lstShares
+            Dim objAccounts As Object() = {Environment.MachineName, strShare, New List(Of ACE_Information)}
+            objDatabase.GetMethod("GetSelectedAccountsFromDB").Invoke(Nothing, objAccounts)
+            ' The accounts to add (their domain and the share's local path come from the share's WMI data, absent here).
+            Assert.Equal({"Everyone|Read|True", "builtin\users|Read|True"}, CType(objAccounts(2), List(Of ACE_Information)).Select(Function(a) a.UserName & "|" & a.Permission & "|" & a.AllowORDeny))
+        Next
     End Sub
 
     <Fact>
@@ -317,6 +321,39 @@ Public Class ManagerJobsTests
 
         Assert.Contains(lstShown, Function(s) s.StartsWith("frmOrphanedSID:") AndAlso s.EndsWith("No data found"))
         Assert.Contains("frmOrphanedSID-GetOrphanedSID" & vbTab & "5" & vbTab & "Operation is not supported on this platform.", File.ReadAllText(Path.Combine(mDataFolder, "PelveraNTFSSecurityManagementSuiteErrorLog.Log")))
+    End Sub
+
+    <Fact>
+    Public Sub Revoke_SelectedAccountsAndPermissionsReachTheRemovalWithTheirAccessTypeAndScope()
+        Dim strShare2 As String = mShare & "2"
+        Directory.CreateDirectory(strShare2)
+        Dim objRevoke As New Dictionary(Of String, Action(Of Form)) From {
+            {"RevokePermissionWizard", Sub(frmWizard As Form)
+                                           CType(Field(frmWizard, "AccountModeRadioButton"), RadioButton).Checked = True
+                                           Click(frmWizard, "cmdCancel")
+                                           CType(Field(frmWizard, "SourceGrid"), DataGridView).Rows.Add(mShare, "", "")
+                                           CType(Field(frmWizard, "SourceGrid"), DataGridView).Rows.Add(strShare2, "", "")
+                                           CType(Field(frmWizard, "ReadOnlyCheckBox"), CheckBox).Checked = True
+                                           Click(frmWizard, "cmdCancel")
+                                           CType(Field(frmWizard, "DailyRadioButton"), RadioButton).Checked = True
+                                           CType(Field(frmWizard, "TargetGrid"), DataGridView).Rows.Add("Everyone")
+                                           CType(Field(frmWizard, "TargetGrid"), DataGridView).Rows.Add("builtin\users")
+                                           Click(frmWizard, "cmdCancel")
+                                           CType(Field(frmWizard, "MonthlyRadioButton"), RadioButton).Checked = True
+                                           CType(Field(frmWizard, "CheckableFolderTree"), TreeView).Nodes(0).Checked = True
+                                           CType(Field(frmWizard, "IncludeSubfoldersCheckBox"), CheckBox).Checked = True
+                                           NextToFinish(frmWizard, "cmdCancel")
+                                       End Sub}}
+        Dim strSummary As String = String.Join("", RunTask("RevokePermissions", objRevoke))
+        Dim strHistory As String = HistoryTexts("PermissionsHistory")
+
+        Assert.Contains("Accounts: Everyone, builtin\users" & vbCrLf & "Permissions: Full Control" & vbCrLf & "Access types: Allow" & vbCrLf & "Apply onto: This folder and subfolders", strSummary)
+        ' Both folders (and the sub-folder) reached 020's removal of the selected accounts' entries, refused at the ACL.
+        Dim strErrors As String = File.ReadAllText(Path.Combine(mDataFolder, "PelveraNTFSSecurityManagementSuiteErrorLog.Log"))
+        Assert.True(Regex.Matches(strErrors, "Permission Manager-RemoveDirectorySelectedAccounts\t\d+\tOperation is not supported on this platform").Count >= 3)
+        Assert.Contains("Folder\File path:" & vbCrLf & "   " & mShare & vbCrLf & "   " & strShare2, ActivityLog())
+        Assert.Contains("|Everyone, builtin\users|", strHistory)
+        Assert.Contains("|Allow|This folder and subfolders|", strHistory)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
