@@ -528,7 +528,7 @@ Partial Friend Class ReportExportForm
 
             ' Collection fills the enumerated folder list that every export and mail loop below
             ' reads.
-            Await reports.CollectAsync(ReportType, 0, False, varSharedFolders, "", Nothing, False)
+            Await reports.CollectAsync(ReportType, 0, False, varSharedFolders, False, False)
 
             varEnumeratedSharedFoldersList = reports.varEnumeratedSharedFoldersList
 
