@@ -22,6 +22,10 @@ Namespace Global.Pelvera.ReportServices
                        ByVal strExportFormat As String, ByRef objExport As Object, ByVal ReportHeaders As Dictionary(Of String, String),
                        ByVal EvalCount As Long, ByVal ColumnCount As Integer, ByVal strLicenseType As String)
             Dim strExtension As String
+            ' The exporters head the report with the current module's name and version.
+            mVariables.gstrCurrentModuleName = strProductLongName
+            mVariables.gstrCurrentModuleShortName = strProductShortName
+            mVariables.gstrCurrentModuleVersion = strProductVersion
             Select Case UCase(strExportFormat)
                 Case "HTML", "HTM"
                     objExport = New CustomHTMLExport()
