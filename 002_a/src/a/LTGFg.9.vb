@@ -94,8 +94,10 @@ Partial Friend Class LTGFg
         Call zeScheduleManageSharedFoldersList(Str_Category, Str_ReportName, Str_Sharename, lstSharedFolders, Blnflag_SuddenBreak, BlnAllNewSelectedAType, strTabName)
         Call zeScheduleManageRevokeAccounts(Str_Category, Str_ReportName, Str_Sharename, AccountList, strTabName)
         Call PrepareOrphanedSIDsforRevoke(Str_Category, Str_ReportName, Str_Sharename, ArrayAccountList, strTabName)
-        Call PrepareAceTypeforRevoke(Str_Category, Str_ReportName, Str_Sharename, lstApplyRules, strTabName)
-        Call zeScheduleManagePermissionsList(Str_Category, Str_ReportName, Str_Sharename, lstSelectedPermissions, strTabName)
+        ' The permissions to revoke go to ApplyPermissions and the entry types to SelectedAceTypelist,
+        ' as the main program's revoke loaders read them.
+        Call zeScheduleManagePermissionsList(Str_Category, Str_ReportName, Str_Sharename, lstApplyRules, strTabName)
+        Call PrepareAceTypeforRevoke(Str_Category, Str_ReportName, Str_Sharename, lstSelectedPermissions, strTabName)
         Call PrepareFolderSearchforRevoke(Str_Category, Str_ReportName, Str_Sharename, StartString, EndString, strTabName)
         Call PrepareFolderLevelsforRevoke(Str_Category, Str_ReportName, Str_Sharename, strApply_upto_n_level, strApply_only_n_level, strApplyafter_n_level, strApplyLeafNodes, ApplySubdirectories, strlevel, strTabName)
         Call zeScheduleManageRevokeOptions(Str_Category, Str_ReportName, Str_Sharename, strremoveall, strRemovselectedAccount, strRemoveoptionAllAccount, strRemoveoptionselectedAccount,
