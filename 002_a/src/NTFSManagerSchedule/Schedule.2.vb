@@ -309,9 +309,9 @@ Partial Friend Class LTGFg
             ' Modify". With no entries the old part is empty.
             oldPermission = "Old Permission(s): " & oldPermission & " --> New Permission(s): " & sPermissions
 
-            ' A non-Nothing strACEOption overrides the list. Otherwise "Both" wins over "Allow",
-            ' which wins over "Deny". With none of them, sAceType stays Nothing.
-            If IsNothing(strACEOption) Then
+            ' A non-empty strACEOption (the replace entry type) overrides the list. Otherwise "Both" wins
+            ' over "Allow", which wins over "Deny". With none of them, sAceType stays Nothing.
+            If String.IsNullOrEmpty(strACEOption) Then
                 If ACEtype.Contains("Both") Then
 
                     sAceType = "Allow & Deny"
