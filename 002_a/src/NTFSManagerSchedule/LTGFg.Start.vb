@@ -49,9 +49,11 @@ Partial Friend Class LTGFg
 
     ''' <summary>
     ''' Writes the permission change report (tblViewReport, one row per grant or revoke run that
-    ''' AddGrantScheduleReport/AddRevokeScheduleReport add) to "task name.CSV" in the export folder.
+    ''' AddGrantScheduleReport/AddRevokeScheduleReport add) to "task name.CSV" in the export folder:
+    ''' this run's rows, those of its kind ("<Grant permissions>", "<Revoke permissions>") dated
+    ''' from its start on. The store keeps every run's rows for the main program's change history.
     ''' </summary>
-    Private Sub CreateReportFromSQLtoExcel(ByVal strExportPath As String)
+    Private Sub CreateReportFromSQLtoExcel(ByVal strExportPath As String, ByVal strRunKind As String, ByVal dtRunStart As Date)
         Dim objCn As Object = Nothing
         Dim objCmd As Object
         Dim objRs As Object = Nothing
@@ -61,12 +63,15 @@ Partial Friend Class LTGFg
                 objCn = CreateObject("ADODB.Connection")
                 If Not OpenConnection(objCn, objDH.DbName("ViewReport")) Then Exit Sub
                 objCmd = CreateObject("ADODB.Command")
-                objCmd.CommandText = "SELECT * FROM [tblViewReport]"
+                objCmd.CommandText = "SELECT * FROM [tblViewReport] WHERE [TaskName] = ? AND [Date] >= ?"
             Else
                 If Not OpenDBConnectionEx(objCn, objDH.SingleSQLDbName("ViewReport")) Then Exit Sub
                 objCmd = CreateObject("ADODB.Command")
-                objCmd.CommandText = "SELECT * FROM [ViewReporttblViewReport]"
+                objCmd.CommandText = "SELECT * FROM [ViewReporttblViewReport] WHERE [TaskName] = ? AND [Date] >= ?"
             End If
+            ' 202 is adVarWChar, 7 adDate and 1 adParamInput.
+            objCmd.Parameters.Append(objCmd.CreateParameter("TaskName", 202, 1, 255, strRunKind))
+            objCmd.Parameters.Append(objCmd.CreateParameter("Date", 7, 1, 0, dtRunStart))
             objCmd.ActiveConnection = objCn
             objRs = objCmd.Execute()
             For intField As Integer = 0 To objRs.Fields.Count - 1

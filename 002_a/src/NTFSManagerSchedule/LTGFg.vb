@@ -269,6 +269,9 @@ Partial Friend Class LTGFg
 			.GGrid = Grd1
 		End With
 
+		' The run's start, to the second as its report rows are dated, selects them for its CSV.
+		Dim dtRunStart As Date = Today.Add(TimeOfDay.TimeOfDay)
+
 		' A check type other than these two does no work, but start and end are still logged and
 		' the window still closes.
 		Select Case z
@@ -280,14 +283,14 @@ Partial Friend Class LTGFg
 					SQLExportTimeStamp = DateTime.Now.ToString()
 				End If
 				RunGrantPermissionsTask()
-				CreateReportFromSQLtoExcel(ad.Gstr_ExportPath)
+				CreateReportFromSQLtoExcel(ad.Gstr_ExportPath, "<Grant permissions>", dtRunStart)
 			Case "Revoke Permissions"
 				If BackEndDatabase = 1 Then
 					ad.Gstr_TableTimeStamp = Format(Today, "yyyyMMdd").Trim() & Format(TimeOfDay, "hhmmss")
 					SQLExportTimeStamp = DateTime.Now.ToString()
 				End If
 				RunRevokePermissionsTask()
-				CreateReportFromSQLtoExcel(ad.Gstr_ExportPath)
+				CreateReportFromSQLtoExcel(ad.Gstr_ExportPath, "<Revoke permissions>", dtRunStart)
 		End Select
 		ad = Nothing
 
