@@ -74,6 +74,33 @@ Partial Public Class RunnerTests
     End Sub
 
     <Fact>
+    Public Sub ReportScheduler_CollectsAStoredFolderReportAndExportsIt()
+        Dim strHome As String = Nothing
+        Dim strData As String = NewDataFolder(strHome)
+        Dim strExport As String = Path.Combine(strHome, "Export")
+        Dim strFolderA As String = Directory.CreateDirectory(Path.Combine(strHome, "Shares", "A")).FullName
+        Dim strFolderB As String = Directory.CreateDirectory(Path.Combine(strHome, "Shares", "B")).FullName
+        mGlob.CheckandCreateTaskSettings(Path.Combine(strData, "Schedules.XML"), "Folders", "MDB", True)
+        Dim objSchedule As New NTFSAuditorManager.DataHandler
+        objSchedule.GStr_Path = strData & Path.DirectorySeparatorChar
+        objSchedule.CheckDb("Schedule")
+        Execute(objSchedule.DbName("Schedule"),
+                "Insert into [tblScheduleMain] ([TaskName], [TaskType]) values ('Folders', 'Built-in')",
+                "Insert into [tblScheduledReports] ([TaskName], [Report Name], [Export], [Export Path], [Export Format], [Print], [Printer], [Email], [Email Format], [To Address], [From Address], [Mail Subject], [Mail Body], [SMTP Server], [Is Zip]) values ('Folders', 'Report211', 'Y', '" & strExport & "', 'CSV', 'N', '', 'N', '', '', '', '', '', '', 'N')",
+                "Insert into [tblSharedFoldersList] ([TaskName], [ReportID], [ServerName], [Folder Path], [Folder Level], [Include subFolders]) values ('Folders', 'Report211', 'SRV', '" & strFolderA & "', 0, True)",
+                "Insert into [tblSharedFoldersList] ([TaskName], [ReportID], [ServerName], [Folder Path], [Folder Level], [Include subFolders]) values ('Folders', 'Report211', 'SRV', '" & strFolderB & "', 0, True)",
+                "Insert into [tblFolderPermReportLevelOptions] ([TaskName], [ReportID], [Hide Identical Permissions], [Include Membership], [Include SID], [CanValidate], [SkipCollection], [CanHighlight], [IncludeErrors], [ExcludeInheritance], [Include Member], [Unknown], [Disabled], [Expired], [Include Files]) values ('Folders', 'Report211', 'N', 'N', 'N', 'N', 'N', 'F', True, 'F', 'N', False, False, False, 'N')")
+
+        RunScheduler("NTFSAuditorSchedule.exe", "Folders", strHome)
+
+        ' 015 Reports.CollectAsync ran: its folder walk tried each folder's ACL (absent on Mono),
+        ' and the report was exported under the product's name and version.
+        Dim strRun As String = Directory.GetDirectories(Path.Combine(strExport, "Folders")).Single()
+        Assert.Contains("GetFolderObjectPermissions", File.ReadAllText(Path.Combine(strRun, "PelveraNTFSSecurityManagementSuiteErrorLog.Log")))
+        Assert.StartsWith("""NTFS Security Auditor v4.1.3""", File.ReadAllText(Path.Combine(strRun, "List of permissions for folders.csv")))
+    End Sub
+
+    <Fact>
     Public Sub ReportScheduler_EndsWithoutExportForATaskMissingFromSchedulesXml()
         Dim strHome As String = Nothing
         Dim strData As String = NewDataFolder(strHome)
