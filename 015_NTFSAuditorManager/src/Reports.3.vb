@@ -52,6 +52,21 @@ Partial Public Class Reports
 						Return " (Select Case when ([" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare].[DomainName]='') THEN [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare].[ServerName] else [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare].[DomainName] + '\'+ [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare].[ServerName] END )as [Domain/Server], [ShareName],[Path], [UserName], [Access Type],[Security], [MaximumUses], [Comment]"
 
 					End If
+				' The domain and server reports read the columns GetSQL's tables hold, in the order of
+				' GetGridHeader's columns.
+				Case "Report3"
+					Return "[DomainName], [ServerName], [OSType]"
+				Case "Report4"
+					Return "[DomainName], [ServerName], [ServerType], [OSType]"
+				Case "Report7"
+					Return "tblAudit.[DomainName], tblAudit.[ServerName], [OSType], [AuditStatus]"
+				Case "Report114", "Report15"
+					' A server's rows carry a blank domain, as the shares' do (Report16).
+					If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then
+						Return "iif([DomainName] =' ', [ServerName] , [DomainName] & '\' & [ServerName]) As [Domain/Server], " & IIf(Replace(objDataHandler.GStr_Tab, "Reports-", "") = "Report114", "[GroupName], [UserName], [Type]", "[UserName], [Type], [Privilege]")
+					Else
+						Return "(Select Case when ([DomainName]='') THEN [ServerName] else [DomainName] + '\'+ [ServerName] END )as [Domain/Server], " & IIf(Replace(objDataHandler.GStr_Tab, "Reports-", "") = "Report114", "[GroupName], [UserName], [Type]", "[UserName], [Type], [Privilege]")
+					End If
 				Case "Report222"
 					' A SQL export always gets the full column set. The three Include flags only
 					' shape the list used outside an export.
