@@ -96,21 +96,7 @@ Namespace ADODB
                 rs.Load(Me, sql, values)
                 Return rs
             End If
-            Dim text As String = JetSql.Translate(sql)
-            Dim alter As Match = Regex.Match(text, "^\s*ALTER\s+TABLE\s+(\[[^\]]+\]|\S+)\s+ALTER\s+COLUMN\s+(\[[^\]]+\]|\S+)", RegexOptions.IgnoreCase)
-            If alter.Success Then
-                ' SQLite keeps any value in any column, so a changed size or type leaves the data
-                ' as it is; the column must exist, as Jet requires.
-                text = "SELECT " & alter.Groups(2).Value & " FROM " & alter.Groups(1).Value & " LIMIT 0"
-            End If
-            Dim add As Match = Regex.Match(text, "^\s*ALTER\s+TABLE\s+(\[[^\]]+\]|\S+)\s+ADD\s+(COLUMN\s+)?", RegexOptions.IgnoreCase)
-            If add.Success Then
-                ' Jet adds several columns in one statement, SQLite one at a time.
-                Dim columns As String() = Regex.Split(text.Substring(add.Length), ",(?![^(]*\))")
-                If columns.Length > 1 Then
-                    text = String.Join(";", Array.ConvertAll(columns, Function(c) "ALTER TABLE " & add.Groups(1).Value & " ADD COLUMN " & c))
-                End If
-            End If
+            Dim text As String = JetSql.Statement(sql)
             Using cmd As SqliteCommand = NewCommand(text, values)
                 Try
                     affected = cmd.ExecuteNonQuery()
@@ -642,6 +628,26 @@ Namespace ADODB
             If Array.Exists(files, Function(f) IO.Path.GetFileName(f) = name) Then Return path
             Dim found As String = Array.Find(files, Function(f) String.Equals(IO.Path.GetFileName(f), name, StringComparison.OrdinalIgnoreCase))
             Return If(found, path)
+        End Function
+
+        ''' <summary>A statement other than a SELECT, translated; Jet's ALTER TABLE forms become SQLite's.</summary>
+        Friend Function Statement(ByVal sql As String) As String
+            Dim text As String = Translate(sql)
+            Dim alter As Match = Regex.Match(text, "^\s*ALTER\s+TABLE\s+(\[[^\]]+\]|\S+)\s+ALTER\s+COLUMN\s+(\[[^\]]+\]|\S+)", RegexOptions.IgnoreCase)
+            If alter.Success Then
+                ' SQLite keeps any value in any column, so a changed size or type leaves the data
+                ' as it is; the column must exist, as Jet requires.
+                text = "SELECT " & alter.Groups(2).Value & " FROM " & alter.Groups(1).Value & " LIMIT 0"
+            End If
+            Dim add As Match = Regex.Match(text, "^\s*ALTER\s+TABLE\s+(\[[^\]]+\]|\S+)\s+ADD\s+(COLUMN\s+)?", RegexOptions.IgnoreCase)
+            If add.Success Then
+                ' Jet adds several columns in one statement, SQLite one at a time.
+                Dim columns As String() = Regex.Split(text.Substring(add.Length), ",(?![^(]*\))")
+                If columns.Length > 1 Then
+                    text = String.Join(";", Array.ConvertAll(columns, Function(c) "ALTER TABLE " & add.Groups(1).Value & " ADD COLUMN " & c))
+                End If
+            End If
+            Return text
         End Function
 
         Friend Function IsSelect(ByVal sql As String) As Boolean
