@@ -160,9 +160,9 @@ Public Class AuditorJobsTests
                                                                 End Sub)
 
         AssertShareChosen(objInfo, DataHandler.DbName("Reports"), "Report211")
-        ' The window fills its grid through OleDb (Jet), absent here: its query is run on the stored rows.
-        Dim frmReport As Object = frmMain.MdiChildren.Single()
-        Assert.Equal("\\localhost\data\hr", Scalar(frmReport.ReportDBName, frmReport.ReportViewerSQLQuery))
+        ' The window fills its grid with the stored rows (FillDGrid, through OleDb).
+        Dim grdReport As DataGridView = Field(frmMain.MdiChildren.Single(), "Grd1")
+        Assert.Equal("\\localhost\data\hr", grdReport.Rows.Cast(Of DataGridViewRow).Single().Cells(0).Value)
     End Sub
 
     <Fact>

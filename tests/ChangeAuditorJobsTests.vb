@@ -31,10 +31,12 @@ Public Class ChangeAuditorJobsTests
         Dim objConnection As Object = AddShareEvents(strDatabase, {"HOST1|alice|5140|12/01/2026", "HOST1|bob|5140|12/01/2026", "HOST2|alice|5140|12/01/2026"})
 
         ' The Access Share report of HOST1 with the quick filter [Change made by] = alice, as the
-        ' report window hands them to the status updater. Reading the report table back into the
-        ' window's grid goes through OleDb (absent here).
+        ' report window hands them to the status updater; it reads the report table back through
+        ' OleDb into the table the window's grid shows.
         Dim objFilter As Object = Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.QuickFilterBuilder"), True)
         Dim objUpdater As New NTFSChangeAuditorDataCom.ReportStatusupdater()
+        Dim tblReport As New DataTable()
+        Dim strQuery As String = ""
         With objUpdater
             .EventID = "5140"
             .IsEntireDB = True
@@ -44,9 +46,10 @@ Public Class ChangeAuditorJobsTests
             .TargetTable = "NTFS_Share_Events_Dumps"
             .ReportName = "Share Activity Reports - (Shares Accessed)"
             .QuickFilterQuery = CStr(objFilter.GetType().GetMethod("GetFilterCriteria").Invoke(objFilter, New Object() {"[Change made by]", "=", "alice", [Enum].ToObject(mShell.GetType("NtfsSecurityReports.ReportHelpers+AuditReportType"), 1)}))
-            .MigrateEventsDataToEventsDumpsTable()
+            .CollectDataTable(Nothing, Nothing, tblReport, strQuery)
         End With
 
+        Assert.Equal({"HOST1|alice"}, tblReport.Rows.Cast(Of DataRow).Select(Function(r) r("Host Name") & "|" & r("Change made by")))
         Assert.Equal({"HOST1|alice"}, ReadRows(objConnection, "NTFS_Share_Events_Dumps"))
         Assert.Equal({"HOST1|bob", "HOST2|alice"}, ReadRows(objConnection, "NTFS_Listener_Share_Events"))
         objConnection.Close()
@@ -58,12 +61,13 @@ Public Class ChangeAuditorJobsTests
         Dim objConnection As Object = AddShareEvents(strDatabase, {"HOST1|alice|5140|12/01/2026", "HOST1|bob|5142|12/01/2026", "HOST1|carol|5143|12/01/2026", "HOST1|dave|5140|11/20/2026", "HOST2|alice|5140|12/01/2026"})
 
         ' A New Search for HOST1's accessed and added shares of two days, as the search window
-        ' hands it on; the search runs these steps, then reads the report tables into its grid
-        ' through OleDb (absent here).
+        ' hands it on; the search moves the events, then reads the report tables through OleDb into
+        ' the table its grid shows.
         Dim objSearch As Object = NewReportSearch(strDatabase, New SearchEventsSettings With {.ReportName = "HOST1 shares", .HostNames = "HOST1;DOMAIN1", .EventIDs = "5140,5142", .SelectEntireDB = False, .StartDate = #11/30/2026#, .ToDate = #12/01/2026#})
-        objSearch.GetType().GetMethod("CreateHandle", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(objSearch, Nothing)
-        objSearch.CheckandMoveData()
+        Dim tblFound As New DataTable()
+        objSearch.CollectTable(Nothing, tblFound, Nothing)
 
+        Assert.Equal({"HOST1|alice", "HOST1|bob"}, tblFound.Rows.Cast(Of DataRow).Select(Function(r) r("Host Name") & "|" & r("Change made by")).OrderBy(Function(x) x))
         Assert.Equal({"HOST1|alice", "HOST1|bob"}, ReadRows(objConnection, "NTFS_Share_Events_Dumps"))
         Assert.Equal({"HOST1|carol", "HOST1|dave", "HOST2|alice"}, ReadRows(objConnection, "NTFS_Listener_Share_Events"))
         objConnection.Close()

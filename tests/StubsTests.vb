@@ -83,4 +83,30 @@ Public Class StubsTests
             ADConnectionManager.SQLServerName = server
         End Try
     End Sub
+    <Fact>
+    Public Sub OleDb_AlertQueueReadAndWrittenBackOverTheFileAdoWrites()
+        ' The listener queues its e-mail alerts through ADO; 017's alert dispatch reads them
+        ' through OleDb (DataBaseUpdationUsingDatatable) and writes their status back.
+        Dim path As String = NewDatabase()
+        Dim lConn As Object = CreateObject("ADODB.Connection")
+        Assert.True(mGlob.OpenConnection(lConn, path))
+        lConn.Execute("CREATE TABLE [NTFS_Listener_Alerts] ([Record Number] AUTOINCREMENT PRIMARY KEY, [Event ID] Text(20), [Mail Alert Status] Text(255), [ReportGenerated Date] DateTime)")
+        lConn.Execute("INSERT INTO [NTFS_Listener_Alerts] ([Event ID], [Mail Alert Status], [ReportGenerated Date]) VALUES ('4663', 'Queued', #12/01/2026 11:00:00#)")
+        lConn.Execute("INSERT INTO [NTFS_Listener_Alerts] ([Event ID], [Mail Alert Status], [ReportGenerated Date]) VALUES ('4663', 'Queued', #12/01/2026 10:00:00#)")
+
+        Dim objQueue As New NTFSChangeAuditorDataCom.DataBaseUpdationUsingDatatable(path, "SELECT * FROM [NTFS_Listener_Alerts] WHERE [Event ID] = '4663' ORDER BY [ReportGenerated Date] ASC")
+        Dim tblAlerts As Data.DataTable = objQueue.GetDataTable()
+        Assert.Equal({#12/01/2026 10:00:00#, #12/01/2026 11:00:00#}, tblAlerts.Rows.Cast(Of Data.DataRow).Select(Function(r) r("ReportGenerated Date")))
+        tblAlerts.Rows(0)("Mail Alert Status") = "Sent"
+        Assert.True(objQueue.SendChangesToDatabase())
+
+        Dim rs As Object = lConn.Execute("SELECT [Mail Alert Status] FROM [NTFS_Listener_Alerts] ORDER BY [Record Number]")
+        Dim lstStatus As New List(Of String)
+        Do While Not rs.EOF
+            lstStatus.Add(rs.Fields(0).Value)
+            rs.MoveNext()
+        Loop
+        mGlob.CloseConnection(lConn)
+        Assert.Equal({"Queued", "Sent"}, lstStatus)
+    End Sub
 End Class
