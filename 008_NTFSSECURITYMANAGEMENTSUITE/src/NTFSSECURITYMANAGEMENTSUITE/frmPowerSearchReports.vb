@@ -1024,7 +1024,7 @@ L_ERR:
             Me.txtStatus.Visible = True
             txtStatus.Text = "Loading data..."
             ' The grid is refilled from data already collected; no shares are scanned again.
-            CollectFilterMDBQuery(strQueries, True)
+            CollectFilterQuery(strQueries, True)
             blnAppend = True
             For Each Query In strQueries
                 If ADConnectionManager.BackEndDatabase = 0 Then
@@ -1068,7 +1068,7 @@ L_ERR:
     ''' Appends to the caller's list without clearing it. The manager here gets only report-level
     ''' settings, with no folder path or permission selections.
     ''' </summary>
-    Sub CollectFilterMDBQuery(ByRef strFilterQuery As List(Of String), Optional ByVal IncludeOrderBy As Boolean = True)
+    Sub CollectFilterQuery(ByRef strFilterQuery As List(Of String), Optional ByVal IncludeOrderBy As Boolean = True)
         Dim strQuery As String = String.Empty
         Dim ItemForFilter As String
         Dim FilterCondition As String = String.Empty
