@@ -993,5 +993,28 @@ Err_Here:
 
     End Sub
 
+    ''' <summary>
+    ''' Appends the query the grid was filled from (015 Reports.Query), whose columns and values
+    ''' the Filter dialog offers.
+    ''' </summary>
+    Sub CollectFilterQuery(ByRef strFilterQuery As List(Of String), Optional ByVal IncludeOrderBy As Boolean = True)
+        strFilterQuery.Add(ReportViewerSQLQuery)
+    End Sub
+
+    ''' <summary>
+    ''' Refills the grid from the rows already stored, through the report's query, which carries
+    ''' the filter FilterForm saved; nothing is collected again.
+    ''' </summary>
+    Sub RefreshGridWithoutCollection(ByVal blnFilterApplied As Boolean, Optional ByVal strFilterString As String = "")
+        Dim objReports As New NTFSAuditorManager.Reports
+        objReports.GObj_DataHandler = GObj_DataHandler
+        ReportViewerSQLQuery = objReports.Query
+        If ADConnectionManager.BackEndDatabase = 0 Then
+            FillDGrid(Grd1, ReportViewerSQLQuery, ReportDBName, objReports.GetGridHeader, gblnSortColumn2, True)
+        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            FillDGridSQL(Grd1, ReportViewerSQLQuery, GObj_DataHandler.SingleSQLDbName("Reports"), objReports.GetGridHeader, gblnSortColumn2, True)
+        End If
+    End Sub
+
 End Class
 End Namespace

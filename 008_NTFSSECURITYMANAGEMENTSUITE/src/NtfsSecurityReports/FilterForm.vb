@@ -115,7 +115,7 @@ Friend Class FilterForm
             System.Windows.Forms.Application.DoEvents()
             Me.Close()
 
-            If MainForm.ActiveMdiChild.Name = "frmBuiltinReport" Then
+            If MainForm.ActiveMdiChild.Name = "frmManagerReport" Then
                 Dim BoolFlags As Boolean = True
                 For Each tmpcondtion As String In lbConditions.Items
                     If Not String.IsNullOrWhiteSpace(sCondition) Then
@@ -807,7 +807,7 @@ ErrorHandler:
         Me.Close()
 
 
-        If MainForm.ActiveMdiChild.Name = "frmBuiltinReport" Then
+        If MainForm.ActiveMdiChild.Name = "frmManagerReport" Then
             CObj(MainForm.ActiveMdiChild).RefreshGridWithoutCollection(False, Nothing)
         Else
 
