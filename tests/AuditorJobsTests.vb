@@ -165,27 +165,66 @@ Public Class AuditorJobsTests
                 "Insert into [tblFolders-UserGroups] ([Host Name], [Share Name], [Sub-Folders], [Folder Path], [Owner], [Full Path]) values ('LOCALHOST', 'data', 'hr', '\\localhost\data', 'admin', '\\localhost\data\hr')",
                 "Insert into [tblFolders-UserGroups-FolderSecurity] ([Host Name], [SecShareName], [SecFolderName], [SecFolderPath], [User Name], [Security], [Access Type]) values ('LOCALHOST', 'data', 'hr', '\\localhost\data', 'Everyone', 'Read', 'Allow')")
 
-        Dim frmMain As Form = RunTask("BuitinPermissionsReport", Sub(frmWizard)
-                                                                    Dim tvwReports As TreeView = Field(frmWizard, "tvwBuiltinReport")
-                                                                    tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes.Find("Report211", False)(0)
-                                                                    objInfo = Field(frmWizard, "_reportSelection")
-                                                                    Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
-                                                                    ' The domain tree (Active Directory, absent) as it lists an unexpanded domain.
-                                                                    CType(Field(frmWizard, "tvwSharedFolderListServers"), TreeView).Nodes.Add("WORKGROUP").Nodes.Add("", "", "torch")
-                                                                    Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
-                                                                    ' The share is looked up on the network: absent here.
-                                                                    CType(Field(frmWizard, "txtFolderPath"), TextBox).Text = LocalShare
-                                                                    Call_(frmWizard, "AddFolder", Nothing, EventArgs.Empty)
-                                                                    ' The row Add Folder makes once the share answers.
-                                                                    Call_(frmWizard, "AddShareRow", Field(frmWizard, "grdFolders"), LocalShare, Field(frmWizard, "_selectedShares"), "WORKGROUP")
-                                                                    Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
-                                                                End Sub)
+        Dim frmMain As Form = RunReport211OnLocalShare(objInfo)
 
         AssertShareChosen(objInfo, DataHandler.DbName("Reports"), "Report211")
         ' The window fills its grid with the stored rows (FillDGrid, through OleDb).
         Dim grdReport As DataGridView = Field(frmMain.MdiChildren.Single(), "Grd1")
         Assert.Equal("\\localhost\data\hr", grdReport.Rows.Cast(Of DataGridViewRow).Single().Cells(0).Value)
     End Sub
+
+    ''' <summary>
+    ''' The grid menu's Filter on report 211's window ([User Name] = 'Everyone', OK) narrows the
+    ''' window's rows to the folder that meets it.
+    ''' </summary>
+    <Fact>
+    Public Sub BuiltinPermissionReport_GridMenuFilterNarrowsItsRows()
+        DataHandler.CheckDb("Reports")
+        DataHandler.CheckDb("Filter") ' as the program's start makes it
+        RunnerTests.Execute(DataHandler.DbName("Reports"),
+                "Insert into [tblFolders-UserGroups] ([Host Name], [Share Name], [Sub-Folders], [Folder Path], [Full Path]) values ('LOCALHOST', 'data', 'hr', '\\localhost\data', '\\localhost\data\hr')",
+                "Insert into [tblFolders-UserGroups] ([Host Name], [Share Name], [Sub-Folders], [Folder Path], [Full Path]) values ('LOCALHOST', 'data', 'it', '\\localhost\data', '\\localhost\data\it')",
+                "Insert into [tblFolders-UserGroups-FolderSecurity] ([Host Name], [SecShareName], [SecFolderName], [SecFolderPath], [User Name]) values ('LOCALHOST', 'data', 'hr', '\\localhost\data', 'Everyone')",
+                "Insert into [tblFolders-UserGroups-FolderSecurity] ([Host Name], [SecShareName], [SecFolderName], [SecFolderPath], [User Name]) values ('LOCALHOST', 'data', 'it', '\\localhost\data', 'admin')")
+        Dim frmMain As Form = RunReport211OnLocalShare(Nothing)
+        Dim grdReport As DataGridView = Field(frmMain.MdiChildren.Single(), "Grd1")
+        Assert.Equal(2, grdReport.RowCount)
+
+        RunAndDrive(frmMain, Sub() CObj(frmMain).MnuPopupFilter_Click(Nothing, EventArgs.Empty),
+                    Sub(frmFilter)
+                        Call_(frmFilter, "OnActivated", EventArgs.Empty)
+                        Field(frmFilter, "cbField").SelectedIndex = 3 ' [User Name]
+                        Field(frmFilter, "cbValues").SelectedItem = "Everyone"
+                        Field(frmFilter, "cbnAdd0").PerformClick()
+                        Field(frmFilter, "OkButton").PerformClick()
+                    End Sub)
+
+        Assert.Equal({"\\localhost\data\hr"}, grdReport.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Value)).ToArray())
+    End Sub
+
+    ''' <summary>
+    ''' Runs built-in report 211 (folder permissions) on this computer's share up to its window;
+    ''' the wizard's selection is handed back in objInfo.
+    ''' </summary>
+    Private Function RunReport211OnLocalShare(ByRef objInfo As BuiltinReportSelectionInfo) As Form
+        Dim objSelection As BuiltinReportSelectionInfo = Nothing
+        RunReport211OnLocalShare = RunTask("BuitinPermissionsReport", Sub(frmWizard)
+                                                                         Dim tvwReports As TreeView = Field(frmWizard, "tvwBuiltinReport")
+                                                                         tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes.Find("Report211", False)(0)
+                                                                         objSelection = Field(frmWizard, "_reportSelection")
+                                                                         Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                                                         ' The domain tree (Active Directory, absent) as it lists an unexpanded domain.
+                                                                         CType(Field(frmWizard, "tvwSharedFolderListServers"), TreeView).Nodes.Add("WORKGROUP").Nodes.Add("", "", "torch")
+                                                                         Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                                                         ' The share is looked up on the network: absent here.
+                                                                         CType(Field(frmWizard, "txtFolderPath"), TextBox).Text = LocalShare
+                                                                         Call_(frmWizard, "AddFolder", Nothing, EventArgs.Empty)
+                                                                         ' The row Add Folder makes once the share answers.
+                                                                         Call_(frmWizard, "AddShareRow", Field(frmWizard, "grdFolders"), LocalShare, Field(frmWizard, "_selectedShares"), "WORKGROUP")
+                                                                         Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                                                     End Sub)
+        objInfo = objSelection
+    End Function
 
     ''' <summary>
     ''' A folder report (201-220) runs server, then folders: two folders of this computer typed on
