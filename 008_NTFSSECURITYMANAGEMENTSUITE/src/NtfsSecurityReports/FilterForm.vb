@@ -705,7 +705,7 @@ ErrorHandler:
 
         Else
             Dim sCondition As String
-            sCondition = IIf(lbConditions.SelectedIndex = -1, GetItemString(lbConditions, 0), GetItemString(lbConditions, lbConditions.SelectedIndex))
+            sCondition = If(lbConditions.SelectedIndex = -1, GetItemString(lbConditions, 0), GetItemString(lbConditions, lbConditions.SelectedIndex))
 
             If lbConditions.SelectedIndex <= 0 Then
                 Toolbar1.Items("delopen").Enabled = (Strings.Left(sCondition, 1) = "(")
