@@ -688,6 +688,15 @@ Err_Here:
         System.Windows.Forms.Application.DoEvents()
     End Sub
     Private Sub Grd1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Grd1.MouseDown
+        ' A right click shows the main window's grid menu, prepared for this window, as on the
+        ' other report windows.
+        If e.Button = Windows.Forms.MouseButtons.Right Then
+            Grd1.Focus()
+            SetMenuFor("Grid", 0, 0)
+            Grd1.ContextMenuStrip = My.Forms.MainForm.mnuContextMenu
+            Grd1.ContextMenuStrip.Show(Grd1, New Point(e.X, e.Y))
+            Grd1.ContextMenuStrip.Close()
+        End If
     End Sub
 
     Public Function SavePermissionDataInMDBForReportViwer(ByVal objGrid As System.Windows.Forms.DataGridView) As Boolean
