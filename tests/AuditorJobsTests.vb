@@ -190,7 +190,9 @@ Public Class AuditorJobsTests
         Dim grdReport As DataGridView = Field(frmMain.MdiChildren.Single(), "Grd1")
         Assert.Equal(2, grdReport.RowCount)
 
-        RunAndDrive(frmMain, Sub() CObj(frmMain).MnuPopupFilter_Click(Nothing, EventArgs.Empty),
+        ' A right click on the grid, then the grid menu's Filter.
+        Call_(grdReport, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 10, 10, 0))
+        RunAndDrive(frmMain, Sub() grdReport.ContextMenuStrip.Items("MnuPopupFilter").PerformClick(),
                     Sub(frmFilter)
                         Call_(frmFilter, "OnActivated", EventArgs.Empty)
                         Field(frmFilter, "cbField").SelectedIndex = 3 ' [User Name]
