@@ -183,15 +183,15 @@ Partial Public Class BuiltinReports
 
     ''' <summary>
     ''' The whole scan runs through Task.Factory.StartNew, so the caller's thread is free while
-    ''' folders are enumerated. Every list argument except the Include lists is a wrapper whose item
-    ''' 0 holds the real array. The Include lists are used exactly as passed.
+    ''' folders are enumerated. The lists are used as 015 and 019 pass them (one entry per share,
+    ''' as the other collectors take them); of the level flags only item 0 is read.
     ''' </summary>
     Public Async Function SearchSharedFolderPermissions(ByVal varShareFoldersList() As Object, ByVal varEnumShareFolderslevel() As Object, ByVal varSubFolderlevelList() As Object, ByVal strTableName1 As String, ByVal strTableName2 As String, ByVal blnHideIdenticalPermissons As Boolean, ByVal varShareDomainList() As Object, Optional ByVal varEnumIncludeUptoList() As Object = Nothing, Optional ByVal varEnumIncludeOnlyonList() As Object = Nothing, Optional ByVal varEnumIncludeAfterList() As Object = Nothing, Optional ByVal varEnumIncludeLeafList() As Object = Nothing) As Task
         Await Task.Factory.StartNew(
             Sub()
                 Dim shareFoldersList As Object()
                 If varShareFoldersList IsNot Nothing Then
-                    shareFoldersList = varShareFoldersList(0)
+                    shareFoldersList = varShareFoldersList
                 Else
                     shareFoldersList = Nothing
                 End If
@@ -205,7 +205,7 @@ Partial Public Class BuiltinReports
 
                 Dim subFolderlevelList As Object()
                 If varSubFolderlevelList IsNot Nothing Then
-                    subFolderlevelList = varSubFolderlevelList(0)
+                    subFolderlevelList = varSubFolderlevelList
                 Else
                     subFolderlevelList = Nothing
                 End If
@@ -215,7 +215,7 @@ Partial Public Class BuiltinReports
 
                 Dim shareDomainList As Object()
                 If varShareDomainList IsNot Nothing Then
-                    shareDomainList = varShareDomainList(0)
+                    shareDomainList = varShareDomainList
                 Else
                     shareDomainList = Nothing
                 End If
@@ -318,8 +318,7 @@ Partial Public Class BuiltinReports
                         Next shareFolder
 
                     Else
-                        ' varShareFoldersList(0) is the same array as shareFoldersList.
-                        Dim FoldersWithDesiredSubFolderLevel As String() = GetParentFolderPath(varShareFoldersList(0), subFolderlevelList, EnumShareFolderslevel, s, True)
+                        Dim FoldersWithDesiredSubFolderLevel As String() = GetParentFolderPath(shareFoldersList, subFolderlevelList, EnumShareFolderslevel, s, True)
                         If Not FoldersWithDesiredSubFolderLevel Is Nothing Then
                             SearchFileObjectPermissions(strTableName1, strTableName2, CLng(0), CLng(0), FoldersWithDesiredSubFolderLevel, True, True, EnumIncludeUptoList, EnumIncludeOnlyonList, EnumIncludeAfterList, EnumIncludeLeafList, shareDomainList)
                         End If

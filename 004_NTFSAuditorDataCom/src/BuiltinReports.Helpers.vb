@@ -781,11 +781,11 @@ Partial Public Class BuiltinReports
         EnumerateFolders(strTableName1, strTableName2, lngLevel, lngSubLevel, arrFolders, False)
     End Sub
 
-    ''' <summary>Each share with its sub-folders down to the level chosen for it (arrLevels, by position).</summary>
+    ''' <summary>Each share with its sub-folders down to the level chosen for it (arrLevels, by position); the arrays' empty last slot is not walked.</summary>
     Private Function GetParentFolderPath(ByVal arrShareFolders As Object, ByVal arrLevels As Object, ByVal objEnumLevel As Object, ByRef intIndex As Integer, ByVal blnIncludeRoot As Boolean) As String()
         Dim lstFolders As New List(Of String)
         Try
-            For intIndex = 0 To arrShareFolders.Length - 1
+            For intIndex = 0 To arrShareFolders.GetUpperBound(0) - 1
                 Dim lstShare As New List(Of String)
                 TraverseSubFolders(CStr(arrShareFolders(intIndex)), CLng(Val(arrLevels(intIndex))), lstShare)
                 If Not blnIncludeRoot AndAlso lstShare.Count > 0 Then lstShare.RemoveAt(0)
