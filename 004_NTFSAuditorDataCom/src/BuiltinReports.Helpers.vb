@@ -1274,11 +1274,12 @@ Partial Public Class BuiltinReports
     ''' <summary>
     ''' Runs a per-share collector over each share of the report (tables strTableName1/2 as main
     ''' and permission table), with its sub-folders down to its level when its level flag is set.
+    ''' The callers' arrays end in an empty slot, which is not walked.
     ''' </summary>
     Private Sub ForEachReportShare(ByVal varShareFoldersList As Object(), ByVal varEnumShareFolderslevel As Object(), ByVal varSubFolderlevelList As Object(), ByVal strTableName1 As String, ByVal strTableName2 As String, ByVal varShareDomainList As Object(), ByVal objCollect As Action(Of String, String, Boolean, String))
         MainTable = strTableName1
         MtFKiZ = strTableName2
-        For intIndex As Integer = 0 To varShareFoldersList.Length - 1
+        For intIndex As Integer = 0 To varShareFoldersList.GetUpperBound(0) - 1
             If mblnReportProcessingCancelled Then Exit For
             strShareUNCPath = CStr(varShareFoldersList(intIndex))
             Dim blnSubFolders As Boolean = varEnumShareFolderslevel IsNot Nothing AndAlso intIndex < varEnumShareFolderslevel.Length AndAlso CBool(varEnumShareFolderslevel(intIndex))
