@@ -557,6 +557,8 @@ Partial Public Class BuiltinReports
             ' CType throws InvalidCastException if the value is not a ConnectionManager. Nothing
             ' is accepted and clears the stored manager.
             mobjConnectionMgr = CType(value, NTFSSecurityManagementSuiteCommon.ConnectionManager)
+            ' The folder, compare and vulnerability walks ask it for the domain's connection.
+            xW9ZbZ = mobjConnectionMgr
         End Set
     End Property
 

@@ -652,8 +652,9 @@ Err_Handler:
     WriteOnly Property ConnectionMGRObject() As Object
         Set(ByVal Value As Object)
             ' As with GObj_DataHandler, the Object is converted to ConnectionManager here, so
-            ' a wrong type fails on assignment.
+            ' a wrong type fails on assignment. The compare collectors (Reports.8) hand it on.
             objConnectionManager = Value
+            mObjConnection = objConnectionManager
         End Set
     End Property
 
