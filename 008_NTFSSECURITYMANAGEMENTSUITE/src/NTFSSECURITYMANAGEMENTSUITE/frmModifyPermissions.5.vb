@@ -652,6 +652,7 @@ L0:
         mobjProcessingDialog = New ProgressDialogController
         mobjProcessingDialog.DialogCaption = "Enumerating..."
         mobjProcessingDialog.DataCollectorObject = Me
+        mobjProcessingDialog.CALLBACK_PROCEDURE_NAME = "EnumerateFolders"
         mobjProcessingDialog.ProgressDialog = Global.My.Forms.ProgressDialog
         ' ShowDialog is modal, so this returns only after the processing dialog closes.
         mobjProcessingDialog.ShowDialog()

@@ -40,7 +40,8 @@ Partial Public Class frmModifyPermissions
         Dim objDirectory As DirectoryInfo
 
         Try
-            arrDirectories = Directory.GetDirectories(UncPath & "\")
+            ' One separator after the path: a drive root ("C:\", "/") keeps only its own.
+            arrDirectories = Directory.GetDirectories(UncPath.TrimEnd(System.IO.Path.DirectorySeparatorChar) & System.IO.Path.DirectorySeparatorChar)
 
             If arrDirectories.Length > 0 Then
                 intIndx = 0

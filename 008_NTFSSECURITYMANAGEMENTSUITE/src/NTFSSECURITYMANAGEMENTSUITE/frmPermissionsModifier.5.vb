@@ -218,6 +218,7 @@ ErrHandler:
             mobjProcessingDialog = New NtfsSecurityReports.ProgressDialogController
             mobjProcessingDialog.DialogCaption = "Enumerating..."
             mobjProcessingDialog.DataCollectorObject = Me
+            mobjProcessingDialog.CALLBACK_PROCEDURE_NAME = "EnumerateFolders"
             mobjProcessingDialog.ProgressDialog = My.Forms.ProgressDialog
             mobjProcessingDialog.ShowDialog()
         End Sub
@@ -242,7 +243,8 @@ ErrHandler:
             Dim strDirectory As String = ""
             Dim objdirInfo As DirectoryInfo
             Try
-                strDirectories = Directory.GetDirectories(Me._currentPath & "\")
+                ' One separator after the path: a drive root ("C:\", "/") keeps only its own.
+                strDirectories = Directory.GetDirectories(Me._currentPath.TrimEnd(System.IO.Path.DirectorySeparatorChar) & System.IO.Path.DirectorySeparatorChar)
                 If strDirectories.Length > 0 Then
                     lngCount = 0
                     Me.FolderTree.BeginUpdate()
