@@ -1,7 +1,65 @@
+Imports System.IO
 Imports Xunit
+Imports NTFSSecurityManagementSuiteCommon
 
-''' <summary>004's Dataflow file collector (file permissions reports 212/223) as 015 starts it.</summary>
+''' <summary>004's collectors (file permissions reports 212/223, power search, compare) as 015 starts them.</summary>
 Public Class AuditorCollectorTests
+
+    ''' <summary>
+    ''' Runs 015's Collect of strReportID as its report window does (interactive, with the
+    ''' program's connection manager) on two folders made for the test; returns the error log.
+    ''' </summary>
+    Private Function CollectTwoFolders(ByVal strReportID As String, ByVal blnSearch As Boolean) As String
+        Dim strDataFolder As String = TestData.NewSuiteDataFolder("collector")
+        ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
+        Dim objData As New NTFSAuditorManager.DataHandler()
+        objData.GStr_Path = strDataFolder & Path.DirectorySeparatorChar
+        objData.GGrid = New Windows.Forms.DataGridView()
+        objData.GStr_Resource = "Reports"
+        objData.GStr_Tab = "Reports-" & strReportID
+        objData.CheckDb("Reports")
+        Dim objReports As New NTFSAuditorManager.Reports()
+        objReports.GObj_DataHandler = objData
+        objReports.ConnectionMGRObject = New ConnectionManager()
+        objReports.IsSearchReport = blnSearch
+        objReports.ReportName = "Two folders"
+        Directory.CreateDirectory(Path.Combine(strDataFolder, "one"))
+        Directory.CreateDirectory(Path.Combine(strDataFolder, "two"))
+
+        ' The connect-as dialog (no rights check here) is cancelled as it opens.
+        Dim tmrCancel As New Windows.Forms.Timer With {.Interval = 300}
+        AddHandler tmrCancel.Tick, Sub()
+                                       For Each frmOpen As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).ToList()
+                                           frmOpen.Visible = False
+                                       Next
+                                   End Sub
+        tmrCancel.Start()
+        objReports.Collect(strReportID, 1, True, , , , New Object() {Path.Combine(strDataFolder, "one"), Path.Combine(strDataFolder, "two"), ""}, , , blnSearch)
+        tmrCancel.Dispose()
+
+        Return File.ReadAllText(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"))
+    End Function
+
+    ''' <summary>Counts the error log's entries of a function.</summary>
+    Private Shared Function Entries(ByVal strLog As String, ByVal strFunction As String) As Integer
+        Return strLog.Split({vbCrLf, vbLf}, StringSplitOptions.None).Count(Function(l) l.Contains(strFunction & " "))
+    End Function
+
+    ''' <summary>The power search (255) hands 015's per-folder lists to 004, which reads the ACL of both folders.</summary>
+    <Fact>
+    Public Sub PowerSearchReadsTheAclOfBothFolders()
+        Dim strLog As String = CollectTwoFolders("Report255", True)
+        Assert.DoesNotContain("cast", strLog)
+        Assert.Equal(2, Entries(strLog, "SearchFileObjectPermission"))
+    End Sub
+
+    ''' <summary>The compare (257) hands the window's connection manager on, and reads the ACL of both folders.</summary>
+    <Fact>
+    Public Sub CompareReadsTheAclOfBothFolders()
+        Dim strLog As String = CollectTwoFolders("Report257", False)
+        Assert.DoesNotContain("GetFoldersPermissionsForCompareACLs", strLog)
+        Assert.Equal(2, Entries(strLog, "GetFolderObjectPermissionsForCompareACLs"))
+    End Sub
 
     <Fact>
     Public Sub FileCollectorWalksUpToTheChosenLevelAndLogsTheFailedAclRead()
