@@ -781,11 +781,11 @@ Partial Public Class BuiltinReports
         EnumerateFolders(strTableName1, strTableName2, lngLevel, lngSubLevel, arrFolders, False)
     End Sub
 
-    ''' <summary>Each share with its sub-folders down to the level chosen for it (arrLevels, by position).</summary>
+    ''' <summary>Each share with its sub-folders down to the level chosen for it (arrLevels, by position); the arrays' empty last slot is not walked.</summary>
     Private Function GetParentFolderPath(ByVal arrShareFolders As Object, ByVal arrLevels As Object, ByVal objEnumLevel As Object, ByRef intIndex As Integer, ByVal blnIncludeRoot As Boolean) As String()
         Dim lstFolders As New List(Of String)
         Try
-            For intIndex = 0 To arrShareFolders.Length - 1
+            For intIndex = 0 To arrShareFolders.GetUpperBound(0) - 1
                 Dim lstShare As New List(Of String)
                 TraverseSubFolders(CStr(arrShareFolders(intIndex)), CLng(Val(arrLevels(intIndex))), lstShare)
                 If Not blnIncludeRoot AndAlso lstShare.Count > 0 Then lstShare.RemoveAt(0)
@@ -1274,11 +1274,12 @@ Partial Public Class BuiltinReports
     ''' <summary>
     ''' Runs a per-share collector over each share of the report (tables strTableName1/2 as main
     ''' and permission table), with its sub-folders down to its level when its level flag is set.
+    ''' The callers' arrays end in an empty slot, which is not walked.
     ''' </summary>
     Private Sub ForEachReportShare(ByVal varShareFoldersList As Object(), ByVal varEnumShareFolderslevel As Object(), ByVal varSubFolderlevelList As Object(), ByVal strTableName1 As String, ByVal strTableName2 As String, ByVal varShareDomainList As Object(), ByVal objCollect As Action(Of String, String, Boolean, String))
         MainTable = strTableName1
         MtFKiZ = strTableName2
-        For intIndex As Integer = 0 To varShareFoldersList.Length - 1
+        For intIndex As Integer = 0 To varShareFoldersList.GetUpperBound(0) - 1
             If mblnReportProcessingCancelled Then Exit For
             strShareUNCPath = CStr(varShareFoldersList(intIndex))
             Dim blnSubFolders As Boolean = varEnumShareFolderslevel IsNot Nothing AndAlso intIndex < varEnumShareFolderslevel.Length AndAlso CBool(varEnumShareFolderslevel(intIndex))
