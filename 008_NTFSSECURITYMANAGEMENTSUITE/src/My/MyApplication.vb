@@ -31,6 +31,7 @@ Namespace My
             Dim lblnConnected As Boolean, lblnADsecUpdate As Boolean, lstrConn As String, lstrDatabasePath As String
 
             Try
+                mVariables.GStr_MsgCap = mGlob.PRODUCT_NAME
 
                 'check for required dlls.
                 If StartupModule.CheckRequiredDlls() = False Then End
