@@ -100,6 +100,8 @@ Partial Public Class DataHandler
                 Return GStr_Path & ScanUserProfile_DB
             Case "SavedProfiles"
                 Return GStr_Path & ScanComputerProfile_DB
+            Case "Hosts"
+                Return GStr_Path & mGlob.ENTERPRISE_PROFILE_HOSTS_DB_NAME
             Case "SharePermissionManager"
                 Return GStr_Path & SHAREPERMISSION_DB
             Case Else

@@ -262,10 +262,10 @@ Partial Public Class DataHandler
                 Lob_Obj.execute("Create Table [tblRevokeManagerFolderLevels] ([TaskName] Text(255),[ApplyUptoNlevel] Text(3),[ApplyonNlevel] Text(3),[ApplyafterNlevel] Text(3),[ApplyLeafNodes] Text(3),[Subfolderlevel] Integer,[RevokeSuffix] Text(3))", , 128)
                 Lob_Obj.execute("Create Table [tblFolderPermSpecificLevels] ([TaskName] Text(255), [Folder Path] memo, ReportID Text(50), [Include Upto] YesNo,[Include OnlyOn] YesNo,[Include After] YesNo,[Include LeafNodes] YesNo,[Sub-Folder Levels] Integer,[Suffix Value] Text(3))", , 128)
 
-            ' DomainList and ServerList build the same four tables, plain and AD lists side by
-            ' side. [Domain Name] is capped at 25 characters, [Host Name] at 65 and [Server Type]
-            ' at 15.
-            Case "DomainList", "ServerList"
+            ' DomainList, ServerList and Hosts (the computer browser's Hosts.lst) build the same four
+            ' tables, plain and AD lists side by side. [Domain Name] is capped at 25 characters,
+            ' [Host Name] at 65 and [Server Type] at 15.
+            Case "DomainList", "ServerList", "Hosts"
                 Lob_Obj.execute("Create Table [tblDomains]       ([Domain Name] Text(25))", , 128)
                 Lob_Obj.execute("Create Table [tblServers]       ([Domain Name] Text(25), [Host Name] Text(65), [Server Type] Text(15))", , 128)
                 Lob_Obj.execute("Create Table [tblADDomains]       ([Domain Name] Text(25),[Forest Name] Text(100))", , 128)

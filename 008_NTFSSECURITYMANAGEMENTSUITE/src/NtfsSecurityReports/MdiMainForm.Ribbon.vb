@@ -217,7 +217,11 @@ Partial Friend Class MainForm
     Private Sub Export()
         Dim objExportSettings As New NTFSSecurityManagementSuiteCommon.ExportSettingsInfo
         If ActiveMdiChild Is Nothing Then Exit Sub
-        objExportSettings.Grd = CObj(ActiveMdiChild).Grd1
+        If ActiveMdiChild.Name = "frmPermissionsChangeHistory" Or ActiveMdiChild.Name = "frmCAPHistory" Then
+            objExportSettings.Grd = CObj(ActiveMdiChild).dgvReportViewer
+        Else
+            objExportSettings.Grd = CObj(ActiveMdiChild).Grd1
+        End If
         objExportSettings.ParentForm = ActiveMdiChild
         objExportSettings.ReportName = ActiveMdiChild.Text
         objExportSettings.ReportGenerateDate = Date.Now.ToString()

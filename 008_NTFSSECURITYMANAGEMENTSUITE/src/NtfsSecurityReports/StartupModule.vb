@@ -491,6 +491,7 @@ EH:
         GObj_DataHandler.CheckDb("SavedShareProfile")
         GObj_DataHandler.CheckDb("SavedUserProfile")
         GObj_DataHandler.CheckDb("SavedProfiles")
+        GObj_DataHandler.CheckDb("Hosts")
         Gobj_Manager_DataHandler.CheckDb("DomainList")
         Gobj_Manager_DataHandler.CheckDb("Enumerator")
         Gobj_Manager_DataHandler.CheckDb("Power Search")

@@ -34,9 +34,10 @@ Public Class UserProfile
         Return ComputerBrowser.AppHelpers.GetUserProfileSavedAccounts(strProfileName, objInfo.DatabasePath, dctAccounts, ErrorLogFileName)
     End Function
 
-    ''' <summary>Opens the user/group scan-profile manager.</summary>
+    ''' <summary>Opens the user/group scan-profile manager on the saved profile names.</summary>
     Public Sub InvokeUserProfileDialog()
         Using frm As New frmUserProfiles(NewProfileInfo())
+            frm.ReLoadProfiles()
             frm.ShowDialog()
         End Using
     End Sub
