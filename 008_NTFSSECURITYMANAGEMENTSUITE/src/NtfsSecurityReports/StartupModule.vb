@@ -356,6 +356,10 @@ EH:
             End
         End If
         objDataHandler.GStr_Path = mGlob.CurrentPath("", True)
+        ' The archive's report keys (Archive.src) come first: the Filter file fills its
+        ' tblPrimaryKeyList from them.
+        objDataHandler.CheckDb("Archive")
+        Gobj_Manager_DataHandler.UpdateNewPrimaryKeys()
         objDataHandler.CheckDb("DomainList")
         objDataHandler.CheckDb("Filter")
         objDataHandler.CheckDb("TempScheduleInfo")
