@@ -206,7 +206,8 @@ Partial Friend Class ReportWizardForm
                 End If
 
                 ' PreviousStepIndex holds the number of the last step, so the label reads as "Step
-                ' 2 of 7".
+                ' 2 of 7": 7 with both report trees, 6 with one (the step map above).
+                PreviousStepIndex = IIf(IsSaving And IsBackNavigation, 7, 6)
                 lblInfo.Text = "Step " & CStr(NextStepIndex) & " of " & CStr(PreviousStepIndex)
                 EnableOrDisableServerCriteria()
                 EnableOrDisableDomainCriteria()

@@ -208,6 +208,24 @@ Partial Friend Class ReportWizardForm
         Next
     End Sub
 
+    ''' <summary>
+    ''' Add Servers…: the program's host selection (frmEnterprise) for the chosen server report; the
+    ''' servers chosen there make the report's list.
+    ''' </summary>
+    Private Sub cmdDomainList1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdDomainList1.Click
+        If tvwServerReports.SelectedNode Is Nothing Then Exit Sub
+        Dim objInfo As New SearchInfo
+        objInfo.ReportName = tvwServerReports.SelectedNode.Text
+        objInfo.IsStandardReport = True
+        My.Forms.EnterpriseSelectionForm.gobjReportInfo = objInfo
+        My.Forms.EnterpriseSelectionForm.ShowDialog()
+        If My.Forms.EnterpriseSelectionForm.tvwSelected.Nodes.Count > 0 Then
+            ServerFolderMap(tvwServerReports.SelectedNode.Name) = My.Forms.EnterpriseSelectionForm.tvwSelected.Nodes.Cast(Of TreeNode).Select(Function(objNode) objNode.Text).ToList()
+        End If
+        My.Forms.EnterpriseSelectionForm = Nothing
+        LoadServerGrid(grdServers, tvwServerReports.SelectedNode.Name, IsCancelled)
+    End Sub
+
     Private Sub LoadServerGrid(ByVal objGrid As DataGridView, ByVal strReportID As String, ByVal blnCancelled As Boolean)
         LoadDomainGrid(objGrid, strReportID, blnCancelled)
     End Sub
