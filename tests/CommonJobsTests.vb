@@ -57,6 +57,9 @@ Public Class CommonJobsTests
                                           If Not blnDriven AndAlso frmOpen.GetType().Name = strFormType Then
                                               blnDriven = True
                                               drive(frmOpen)
+                                          ElseIf frmOpen.GetType().Name = "MessageBoxForm" Then
+                                              ' Closed, not hidden: a hidden message box leaves its owner disabled.
+                                              frmOpen.Close()
                                           ElseIf frmOpen.GetType().Name <> strFormType AndAlso frmOpen.MdiParent Is Nothing Then
                                               frmOpen.Visible = False
                                           End If
@@ -276,6 +279,31 @@ Public Class CommonJobsTests
                    frmWizard.Close()
                End Sub)
         Assert.Equal({"True", "/srv/reports", "CSV", "True", "admin@example.test"}, {CStr(objLoaded.ExportReport), objLoaded.ExportPath, objLoaded.ExportFormat, CStr(objLoaded.EmailReport), objLoaded.SentAddress})
+    End Sub
+
+    <Fact>
+    Public Sub PowerExportStandardReports_TheWizardReachesFinish()
+        ' A server report checked on the report page; Next walks its pages until it reads Finish.
+        Dim lstSteps As New List(Of String)
+        Dim strReportID As String = Nothing
+        RunJob(Sub(frmMain) CObj(frmMain).RunRibbonTask("PowerExportResouceReport"), "ReportWizardForm",
+               Sub(frmWizard)
+                   Dim cmdNext As Button = Field(frmWizard, "cmdNext")
+                   Dim objReport As TreeNode = CType(Field(frmWizard, "tvwReports"), TreeView).Nodes("Shares and Resources").Nodes(0)
+                   objReport.Checked = True
+                   strReportID = objReport.Name
+                   Do While cmdNext.Text <> "&Finish" AndAlso lstSteps.Count < 8
+                       cmdNext.PerformClick()
+                       lstSteps.Add(CType(Field(frmWizard, "lblInfo"), Label).Text)
+                   Loop
+                   Field(frmWizard, "TxtTaskName").Text = "Weekly servers"
+                   ' Finish, after this tick: its message boxes are then closed as they come.
+                   If cmdNext.Text = "&Finish" Then frmWizard.BeginInvoke(New Action(AddressOf cmdNext.PerformClick)) Else frmWizard.Close()
+               End Sub, True)
+
+        Assert.Equal("Step 2 of 6", lstSteps(0))
+        Assert.Equal(5, lstSteps.Count)
+        Assert.Contains(strReportID, CType(Shell("ReportHelpers", "GetTaskReports", "Weekly servers"), List(Of String)))
     End Sub
 
     ''' <summary>The scheduled tasks' database of the list (the manager's, NTFSManagerInfo.src, or the auditor's, NTFSSAInfo.src).</summary>
