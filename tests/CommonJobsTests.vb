@@ -147,6 +147,40 @@ Public Class CommonJobsTests
         Assert.DoesNotContain("user11", strText)
     End Sub
 
+    <Fact>
+    Public Sub GridExport_OfPermissionsHistoryWritesItsRows()
+        ' 15 recorded changes (tblViewReport of ViewReport.dat), as the manager's jobs record them.
+        Dim objHandler As Object = mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler", ANY).GetValue(Nothing)
+        objHandler.GStr_Path = mGlob.CurrentPath("", True)
+        objHandler.CheckDb("ViewReport")
+        Dim objConn As Object = Nothing
+        Assert.True(mGlob.OpenConnection(objConn, objHandler.DbName("ViewReport")))
+        For i As Integer = 1 To 15
+            objConn.Execute("INSERT INTO [tblViewReport] ([TaskName], [Account Name], [Date], [Share Path]) VALUES ('<Grant Permissions> Task', 'user" & i & "', #" & Now.ToString("G", Globalization.CultureInfo.InvariantCulture) & "#, '\\srv\share')")
+        Next
+        objConn.Close()
+        Dim strExportFolder As String = mGlob.CurrentPath("Export", True)
+        Directory.CreateDirectory(strExportFolder)
+        mGlob.CheckEval(False, "NTFS Security Auditor", "4.1.0")
+
+        For Each strFormat As String In {"CSV", "HTML"}
+            RunJob(Sub(frmMain)
+                       CObj(frmMain).RunRibbonTask("PermissionsHistory")
+                       frmMain.GetType().GetMethod("Export", ANY).Invoke(frmMain, Nothing)
+                   End Sub, "ExportOptions",
+                   Sub(frmOptions)
+                       Field(frmOptions, "cmbFileType").Text = strFormat
+                       Field(frmOptions, "txtPath").Text = strExportFolder
+                       Field(frmOptions, "txtFileName").Text = "History"
+                       Field(frmOptions, "chkExporttoTimeStampFolder").Checked = False
+                       Field(frmOptions, "cmdOk").PerformClick()
+                   End Sub)
+            Dim strText As String = File.ReadAllText(Path.Combine(strExportFolder, "History." & strFormat))
+            Assert.Contains("Account Name", strText)
+            Assert.Equal(10, Text.RegularExpressions.Regex.Matches(strText, "user\d+").Count)
+        Next
+    End Sub
+
     ''' <summary>A domain report window as the filter reads it: its tree (the domain chosen) and grid.</summary>
     Public Class DomainWindow
         Inherits Form
