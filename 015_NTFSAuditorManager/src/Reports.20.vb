@@ -122,7 +122,7 @@ Partial Public Class Reports
         Catch ex As Exception
             Return False
         End Try
-        If IsDBNull(varValue) OrElse IsNothing(varValue) OrElse CStr(varValue) = "" Or CStr(varValue) = "N" Then Return False
+        If IsDBNull(varValue) OrElse IsNothing(varValue) OrElse CStr(varValue) = "" OrElse CStr(varValue) = "N" Then Return False
         If CStr(varValue) = "Y" Then Return True
         Return CBool(varValue)
     End Function

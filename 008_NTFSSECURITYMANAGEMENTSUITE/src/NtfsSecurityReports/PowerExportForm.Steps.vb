@@ -100,6 +100,28 @@ Partial Friend Class PowerExportForm
         ReportHelpers.LoadSavedShareProfiles(SelectionComboBox)
     End Sub
 
+    ''' <summary>
+    ''' The shares grid's link row opens the share picker; the chosen servers and shared folders are
+    ''' added (path, include sub-folders, level, options link, remove link) and kept by path.
+    ''' </summary>
+    Private Sub grdFolders_CellClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles grdFolders.CellClick
+        If e.RowIndex < 0 OrElse CStr(grdFolders.Rows(e.RowIndex).Cells(0).Value & "") <> "Click here to add server or shared folder" Then Exit Sub
+        _searchInfo.ReportID = tvwReports.SelectedNode.Name
+        _searchInfo.ReferenceGridView = grdFolders
+        _searchInfo.EnumObjectType = "Reports-Enumeration-Shares"
+        Dim objSharesByServer As New NTFSSECURITYMANAGEMENTSUITE.frmShareFolderSelection
+        objSharesByServer.OBJReportInfo = _searchInfo
+        If objSharesByServer.ShowDialog() = System.Windows.Forms.DialogResult.OK AndAlso objSharesByServer.colSharedFoldersInfo IsNot Nothing Then
+            If _selectedAccounts Is Nothing Then _selectedAccounts = New Collection
+            For Each objFolderInfo As SharedFolderInfo In objSharesByServer.colSharedFoldersInfo
+                If Not ReportHelpers.ListItemPresentBR(grdFolders, objFolderInfo.SharedFolderName) Then
+                    grdFolders.Rows.Add(objFolderInfo.SharedFolderName, True, "All", "Edit...", "Remove")
+                    _selectedAccounts.Add(objFolderInfo, objFolderInfo.SharedFolderName)
+                End If
+            Next
+        End If
+    End Sub
+
     ''' <summary>The task's saved shares (edit mode) in the shares grid.</summary>
     Private Sub LoadAccountsListtoGrid(ByVal objGrid As DataGridView, ByVal strReportID As String, ByVal objShares As Collection)
         Do While objGrid.Rows.Count > 1

@@ -93,6 +93,8 @@ Partial Module ReportHelpers
             objRs("Print").Value = IIf(objExport.PrintReport, "Y", "N")
             ' No printer is kept as empty text: the move between the task stores quotes it as text.
             objRs("Printer").Value = objExport.PrinterName & ""
+            objRs("File Name").Value = objExport.FileName & ""
+            objRs("Report Title").Value = objExport.ReportTitle & ""
             objRs("Email").Value = IIf(objExport.EmailReport, "Y", "N")
             objRs("Email Format").Value = objExport.EmailFormat
             objRs("To Address").Value = objExport.SentAddress
@@ -120,7 +122,9 @@ Partial Module ReportHelpers
             For Each objRow As DataGridViewRow In objGrid.Rows
                 Dim strPath As String = CStr(ValueOrDefault(objRow.Cells(0).Value, ""))
                 If strPath = "" OrElse strPath.StartsWith("Click here") Then Continue For
-                mGlob.GetComputerNameFromUncPath(strPath, strServer)
+                ' A server with no share path stands for all its shares (IsEnumerateShare).
+                Dim blnEnumerateShare As Boolean = Not mGlob.GetComputerNameFromUncPath(strPath, strServer)
+                If blnEnumerateShare Then strServer = strPath.TrimStart("\"c)
                 objRs.AddNew()
                 objRs("TaskName").Value = strTaskName
                 objRs("ReportID").Value = strReportID
@@ -128,6 +132,7 @@ Partial Module ReportHelpers
                 objRs("Folder Path").Value = strPath
                 objRs("Folder Level").Value = 0
                 objRs("Include subFolders").Value = True
+                objRs("IsEnumerateShare").Value = blnEnumerateShare
                 objRs.Update()
             Next
         End If
