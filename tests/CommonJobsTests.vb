@@ -340,6 +340,46 @@ Public Class CommonJobsTests
         Assert.Contains(strReportID, CType(Shell("ReportHelpers", "GetTaskReports", "Weekly servers"), List(Of String)))
     End Sub
 
+    <Fact>
+    Public Sub PowerExportTask_KeepsItsExportSettingsAndShares()
+        ' A Security Vulnerabilities task: two entries on the shares page, as the share picker adds
+        ' them (a shared folder and a whole server), export to the data folder's Export, then Finish.
+        Dim strExportFolder As String = mGlob.CurrentPath("Export", True)
+        RunJob(Sub(frmMain) CObj(frmMain).RunRibbonTask("PowerExportSecurityVulnerabilities"), "PowerExportForm",
+               Sub(frmWizard)
+                   Dim cmdNext As Button = Field(frmWizard, "cmdNext")
+                   Dim tvwReports As TreeView = Field(frmWizard, "tvwReports")
+                   tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes("Report232")
+                   Field(frmWizard, "TxtTaskName").Text = "Weekly vulnerabilities"
+                   cmdNext.PerformClick()
+                   Dim grdFolders As DataGridView = Field(frmWizard, "grdFolders")
+                   grdFolders.Rows.Add("\\fs01\data", True, "All", "Edit...", "Remove")
+                   grdFolders.Rows.Add("fs02", True, "All", "Edit...", "Remove")
+                   cmdNext.PerformClick()
+                   Field(frmWizard, "ChkExport").Checked = True
+                   Field(frmWizard, "txtExportPath").Text = strExportFolder
+                   For intStep As Integer = 1 To 5
+                       If cmdNext.Text = "&Finish" Then Exit For
+                       cmdNext.PerformClick()
+                   Next
+                   If cmdNext.Text = "&Finish" Then frmWizard.BeginInvoke(New Action(AddressOf cmdNext.PerformClick)) Else frmWizard.Close()
+               End Sub, True)
+
+        ' The task database keeps the report's export settings and both entries.
+        Dim objConn As Object = OpenScheduleDatabase("GObj_DataHandler")
+        Dim objRs As Object = objConn.Execute("SELECT [Export Path], [File Name] FROM [tblScheduledReports] WHERE [TaskName] = 'Weekly vulnerabilities'")
+        Assert.False(objRs.EOF)
+        Assert.Equal(strExportFolder, CStr(objRs("Export Path").Value))
+        Dim lstShares As New List(Of String)
+        objRs = objConn.Execute("SELECT [Folder Path], [ServerName], [IsEnumerateShare] FROM [tblSharedFoldersList] WHERE [TaskName] = 'Weekly vulnerabilities' ORDER BY [Folder Path]")
+        Do While Not objRs.EOF
+            lstShares.Add(objRs("Folder Path").Value & "|" & objRs("ServerName").Value & "|" & CBool(objRs("IsEnumerateShare").Value))
+            objRs.MoveNext()
+        Loop
+        objConn.Close()
+        Assert.Equal({"\\fs01\data|fs01|False", "fs02|fs02|True"}, lstShares)
+    End Sub
+
     ''' <summary>The scheduled tasks' database of the list (the manager's, NTFSManagerInfo.src, or the auditor's, NTFSSAInfo.src).</summary>
     Private Shared Function OpenScheduleDatabase(Optional ByVal strHandler As String = "Gobj_Manager_DataHandler") As Object
         Dim objConn As Object = Nothing
