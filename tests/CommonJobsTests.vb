@@ -57,6 +57,9 @@ Public Class CommonJobsTests
                                           If Not blnDriven AndAlso frmOpen.GetType().Name = strFormType Then
                                               blnDriven = True
                                               drive(frmOpen)
+                                          ElseIf frmOpen.GetType().Name = "MessageBoxForm" Then
+                                              ' Closed, not hidden: a hidden message box leaves its owner disabled.
+                                              frmOpen.Close()
                                           ElseIf frmOpen.GetType().Name <> strFormType AndAlso frmOpen.MdiParent Is Nothing Then
                                               frmOpen.Visible = False
                                           End If
@@ -142,6 +145,40 @@ Public Class CommonJobsTests
         Assert.Contains("Account Name", strText)
         Assert.Contains("user10", strText)
         Assert.DoesNotContain("user11", strText)
+    End Sub
+
+    <Fact>
+    Public Sub GridExport_OfPermissionsHistoryWritesItsRows()
+        ' 15 recorded changes (tblViewReport of ViewReport.dat), as the manager's jobs record them.
+        Dim objHandler As Object = mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler", ANY).GetValue(Nothing)
+        objHandler.GStr_Path = mGlob.CurrentPath("", True)
+        objHandler.CheckDb("ViewReport")
+        Dim objConn As Object = Nothing
+        Assert.True(mGlob.OpenConnection(objConn, objHandler.DbName("ViewReport")))
+        For i As Integer = 1 To 15
+            objConn.Execute("INSERT INTO [tblViewReport] ([TaskName], [Account Name], [Date], [Share Path]) VALUES ('<Grant Permissions> Task', 'user" & i & "', #" & Now.ToString("G", Globalization.CultureInfo.InvariantCulture) & "#, '\\srv\share')")
+        Next
+        objConn.Close()
+        Dim strExportFolder As String = mGlob.CurrentPath("Export", True)
+        Directory.CreateDirectory(strExportFolder)
+        mGlob.CheckEval(False, "NTFS Security Auditor", "4.1.0")
+
+        For Each strFormat As String In {"CSV", "HTML"}
+            RunJob(Sub(frmMain)
+                       CObj(frmMain).RunRibbonTask("PermissionsHistory")
+                       frmMain.GetType().GetMethod("Export", ANY).Invoke(frmMain, Nothing)
+                   End Sub, "ExportOptions",
+                   Sub(frmOptions)
+                       Field(frmOptions, "cmbFileType").Text = strFormat
+                       Field(frmOptions, "txtPath").Text = strExportFolder
+                       Field(frmOptions, "txtFileName").Text = "History"
+                       Field(frmOptions, "chkExporttoTimeStampFolder").Checked = False
+                       Field(frmOptions, "cmdOk").PerformClick()
+                   End Sub)
+            Dim strText As String = File.ReadAllText(Path.Combine(strExportFolder, "History." & strFormat))
+            Assert.Contains("Account Name", strText)
+            Assert.Equal(10, Text.RegularExpressions.Regex.Matches(strText, "user\d+").Count)
+        Next
     End Sub
 
     ''' <summary>A domain report window as the filter reads it: its tree (the domain chosen) and grid.</summary>
@@ -276,6 +313,71 @@ Public Class CommonJobsTests
                    frmWizard.Close()
                End Sub)
         Assert.Equal({"True", "/srv/reports", "CSV", "True", "admin@example.test"}, {CStr(objLoaded.ExportReport), objLoaded.ExportPath, objLoaded.ExportFormat, CStr(objLoaded.EmailReport), objLoaded.SentAddress})
+    End Sub
+
+    <Fact>
+    Public Sub PowerExportStandardReports_TheWizardReachesFinish()
+        ' A server report checked on the report page; Next walks its pages until it reads Finish.
+        Dim lstSteps As New List(Of String)
+        Dim strReportID As String = Nothing
+        RunJob(Sub(frmMain) CObj(frmMain).RunRibbonTask("PowerExportResouceReport"), "ReportWizardForm",
+               Sub(frmWizard)
+                   Dim cmdNext As Button = Field(frmWizard, "cmdNext")
+                   Dim objReport As TreeNode = CType(Field(frmWizard, "tvwReports"), TreeView).Nodes("Shares and Resources").Nodes(0)
+                   objReport.Checked = True
+                   strReportID = objReport.Name
+                   Do While cmdNext.Text <> "&Finish" AndAlso lstSteps.Count < 8
+                       cmdNext.PerformClick()
+                       lstSteps.Add(CType(Field(frmWizard, "lblInfo"), Label).Text)
+                   Loop
+                   Field(frmWizard, "TxtTaskName").Text = "Weekly servers"
+                   ' Finish, after this tick: its message boxes are then closed as they come.
+                   If cmdNext.Text = "&Finish" Then frmWizard.BeginInvoke(New Action(AddressOf cmdNext.PerformClick)) Else frmWizard.Close()
+               End Sub, True)
+
+        Assert.Equal("Step 2 of 6", lstSteps(0))
+        Assert.Equal(5, lstSteps.Count)
+        Assert.Contains(strReportID, CType(Shell("ReportHelpers", "GetTaskReports", "Weekly servers"), List(Of String)))
+    End Sub
+
+    <Fact>
+    Public Sub PowerExportTask_KeepsItsExportSettingsAndShares()
+        ' A Security Vulnerabilities task: two entries on the shares page, as the share picker adds
+        ' them (a shared folder and a whole server), export to the data folder's Export, then Finish.
+        Dim strExportFolder As String = mGlob.CurrentPath("Export", True)
+        RunJob(Sub(frmMain) CObj(frmMain).RunRibbonTask("PowerExportSecurityVulnerabilities"), "PowerExportForm",
+               Sub(frmWizard)
+                   Dim cmdNext As Button = Field(frmWizard, "cmdNext")
+                   Dim tvwReports As TreeView = Field(frmWizard, "tvwReports")
+                   tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes("Report232")
+                   Field(frmWizard, "TxtTaskName").Text = "Weekly vulnerabilities"
+                   cmdNext.PerformClick()
+                   Dim grdFolders As DataGridView = Field(frmWizard, "grdFolders")
+                   grdFolders.Rows.Add("\\fs01\data", True, "All", "Edit...", "Remove")
+                   grdFolders.Rows.Add("fs02", True, "All", "Edit...", "Remove")
+                   cmdNext.PerformClick()
+                   Field(frmWizard, "ChkExport").Checked = True
+                   Field(frmWizard, "txtExportPath").Text = strExportFolder
+                   For intStep As Integer = 1 To 5
+                       If cmdNext.Text = "&Finish" Then Exit For
+                       cmdNext.PerformClick()
+                   Next
+                   If cmdNext.Text = "&Finish" Then frmWizard.BeginInvoke(New Action(AddressOf cmdNext.PerformClick)) Else frmWizard.Close()
+               End Sub, True)
+
+        ' The task database keeps the report's export settings and both entries.
+        Dim objConn As Object = OpenScheduleDatabase("GObj_DataHandler")
+        Dim objRs As Object = objConn.Execute("SELECT [Export Path], [File Name] FROM [tblScheduledReports] WHERE [TaskName] = 'Weekly vulnerabilities'")
+        Assert.False(objRs.EOF)
+        Assert.Equal(strExportFolder, CStr(objRs("Export Path").Value))
+        Dim lstShares As New List(Of String)
+        objRs = objConn.Execute("SELECT [Folder Path], [ServerName], [IsEnumerateShare] FROM [tblSharedFoldersList] WHERE [TaskName] = 'Weekly vulnerabilities' ORDER BY [Folder Path]")
+        Do While Not objRs.EOF
+            lstShares.Add(objRs("Folder Path").Value & "|" & objRs("ServerName").Value & "|" & CBool(objRs("IsEnumerateShare").Value))
+            objRs.MoveNext()
+        Loop
+        objConn.Close()
+        Assert.Equal({"\\fs01\data|fs01|False", "fs02|fs02|True"}, lstShares)
     End Sub
 
     ''' <summary>The scheduled tasks' database of the list (the manager's, NTFSManagerInfo.src, or the auditor's, NTFSSAInfo.src).</summary>

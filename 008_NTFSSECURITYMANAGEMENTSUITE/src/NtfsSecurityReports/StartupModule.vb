@@ -356,6 +356,10 @@ EH:
             End
         End If
         objDataHandler.GStr_Path = mGlob.CurrentPath("", True)
+        ' The archive's report keys (Archive.src) come first: the Filter file fills its
+        ' tblPrimaryKeyList from them.
+        objDataHandler.CheckDb("Archive")
+        Gobj_Manager_DataHandler.UpdateNewPrimaryKeys()
         objDataHandler.CheckDb("DomainList")
         objDataHandler.CheckDb("Filter")
         objDataHandler.CheckDb("TempScheduleInfo")
@@ -491,6 +495,7 @@ EH:
         GObj_DataHandler.CheckDb("SavedShareProfile")
         GObj_DataHandler.CheckDb("SavedUserProfile")
         GObj_DataHandler.CheckDb("SavedProfiles")
+        GObj_DataHandler.CheckDb("Hosts")
         Gobj_Manager_DataHandler.CheckDb("DomainList")
         Gobj_Manager_DataHandler.CheckDb("Enumerator")
         Gobj_Manager_DataHandler.CheckDb("Power Search")
