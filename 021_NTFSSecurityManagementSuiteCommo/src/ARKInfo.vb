@@ -121,6 +121,28 @@ Public Class ARKInfo
     End Function
 
     ''' <summary>
+    ''' Writes the shared folders of the server into tblShares ([Host Name] "\\server", the share's
+    ''' name and its UNC path), where 015's share enumeration reads them back. Returns 0, or the
+    ''' error number.
+    ''' </summary>
+    Public Function GetSharesInComputer(ByVal strServerName As String, ByVal strUserName As String, ByVal strPassword As String, ByVal strDatabasePath As String) As Integer
+        Try
+            Dim lstShares As New List(Of String)
+            Using objServer As New DirectoryEntry("WinNT://" & strServerName & "/LanmanServer", If(String.IsNullOrEmpty(strUserName), Nothing, strUserName), If(String.IsNullOrEmpty(strUserName), Nothing, strPassword))
+                For Each objChild As DirectoryEntry In objServer.Children
+                    If String.Equals(objChild.SchemaClassName, "FileShare", StringComparison.OrdinalIgnoreCase) Then lstShares.Add(objChild.Name)
+                Next
+            End Using
+            For Each strShare As String In lstShares
+                AddRow(strDatabasePath, "tblShares", New String() {"Host Name", "Shares Name", "Shares Path"}, New Object() {"\\" & strServerName, strShare, "\\" & strServerName & "\" & strShare})
+            Next
+            Return 0
+        Catch ex As Exception
+            Return LogError(ex, "GetSharesInComputer")
+        End Try
+    End Function
+
+    ''' <summary>
     ''' The NetBIOS computer and domain (workgroup) names of a computer. This computer answers from
     ''' its own names; another one is asked over the network. Returns 0, or the error number with
     ''' strErrorDescription set.
