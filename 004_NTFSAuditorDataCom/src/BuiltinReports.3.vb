@@ -45,8 +45,7 @@ Partial Public Class BuiltinReports
                 If fsTfN = False Then
                     ' The Include flags and Subfolderlevel are set on Me before
                     ' ListSubDACPermissons runs, because that method reads them to choose how
-                    ' subfolders are picked. If an Include list is Nothing or too short, the
-                    ' exception ends the whole loop in the Catch below.
+                    ' subfolders are picked.
                     Me.IncludeUpto = CBool(varEnumIncludeUptoList(i))
                     Me.IncludeAfter = CBool(varEnumIncludeAfterList(i))
                     Me.IncludeLeaf = CBool(varEnumIncludeLeafList(i))

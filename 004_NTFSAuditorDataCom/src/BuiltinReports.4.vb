@@ -209,8 +209,6 @@ Partial Public Class BuiltinReports
             ' parallel list must hold at least as many entries as are processed.
             For lintLoopCounter = 0 To varShareFolderslist.GetUpperBound(0) - 1
                 If blnCancelLoading = True Then Exit For
-                ' The optional include lists are indexed without a Nothing check. Omitting one
-                ' throws, and the Catch then ends the whole loop, not just this share.
                 IncludeUpto = CBool(varEnumIncludeUptoList(lintLoopCounter))
                 IncludeAfter = CBool(varEnumIncludeAfterList(lintLoopCounter))
                 IncludeLeaf = CBool(varEnumIncludeLeafList(lintLoopCounter))
@@ -256,8 +254,6 @@ Partial Public Class BuiltinReports
             ' parallel list must hold at least as many entries as are processed.
             For lintLoopCounter = 0 To varShareFoldersList.GetUpperBound(0) - 1
                 If blnCancelLoading = True Then Exit For
-                ' The optional include lists are indexed without a Nothing check. Omitting one
-                ' throws, and the Catch then ends the whole loop.
                 IncludeUpto = CBool(varEnumIncludeUptoList(lintLoopCounter))
                 IncludeAfter = CBool(varEnumIncludeAfterList(lintLoopCounter))
                 IncludeLeaf = CBool(varEnumIncludeLeafList(lintLoopCounter))

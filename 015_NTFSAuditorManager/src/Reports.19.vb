@@ -406,21 +406,20 @@ Partial Public Class Reports
                         ElseIf GStr_ReportID = "Report213" Then
                             Await objBuiltinReports.GetSharesPermissionsForFoldersForNestedGroupMembers(ReportDetails, GArr_ControlFlag, AclId, GArr_Tables(0), GArr_Tables(1), GBln_IncludeShares, GArr_DomainName, GArr_UserNameFilter, GArr_SharePermission, GArr_Exclude_Inherited_Aces, GArr_Exclude_Administrative_Aces)
                         ElseIf GStr_ReportID = "Report226" Then
-                            ' The DAC reports set IsDACReport before the call. They pass Nothing
-                            ' in place of the user name, share permission and exclusion arrays,
-                            ' and they are not awaited. CollectAsync does not send Report217 to
-                            ' this method.
+                            ' The DAC reports set IsDACReport before the call and pass the same
+                            ' four per-folder level lists as 211, 222 and 219. They are not
+                            ' awaited. CollectAsync does not send Report217 to this method.
                             objBuiltinReports.IsDACReport = True
-                            objBuiltinReports.GetShareDACPermissions(ReportDetails, GArr_ControlFlag, AclId, GArr_Tables(0), GArr_Tables(1), GBln_IncludeShares, GArr_DomainName, Nothing, Nothing, Nothing, Nothing)
+                            objBuiltinReports.GetShareDACPermissions(ReportDetails, GArr_ControlFlag, AclId, GArr_Tables(0), GArr_Tables(1), GBln_IncludeShares, GArr_DomainName, GArr_UserNameFilter, GArr_SharePermission, GArr_Exclude_Inherited_Aces, GArr_Exclude_Administrative_Aces)
                         ElseIf GStr_ReportID = "Report216" Then
                             objBuiltinReports.IsDACReport = True
-                            objBuiltinReports.GetShareDACpermissionsforfolder(ReportDetails, GArr_ControlFlag, AclId, GArr_Tables(0), GArr_Tables(1), GBln_IncludeShares, GArr_DomainName, Nothing, Nothing, Nothing, Nothing)
+                            objBuiltinReports.GetShareDACpermissionsforfolder(ReportDetails, GArr_ControlFlag, AclId, GArr_Tables(0), GArr_Tables(1), GBln_IncludeShares, GArr_DomainName, GArr_UserNameFilter, GArr_SharePermission, GArr_Exclude_Inherited_Aces, GArr_Exclude_Administrative_Aces)
                         ElseIf GStr_ReportID = "Report217" Then
                             objBuiltinReports.IsDACReport = True
                             objBuiltinReports.GetCAPandRulespermissions(ReportDetails, GArr_ControlFlag, AclId, GArr_Tables(0), GArr_Tables(1), GBln_IncludeShares, GArr_DomainName)
                         ElseIf GStr_ReportID = "Report218" Then
                             objBuiltinReports.IsDACReport = True
-                            objBuiltinReports.GetShareDACPolicyAffected(ReportDetails, GArr_ControlFlag, AclId, GArr_Tables(0), GBln_IncludeShares, GArr_DomainName, Nothing, Nothing, Nothing, Nothing)
+                            objBuiltinReports.GetShareDACPolicyAffected(ReportDetails, GArr_ControlFlag, AclId, GArr_Tables(0), GBln_IncludeShares, GArr_DomainName, GArr_UserNameFilter, GArr_SharePermission, GArr_Exclude_Inherited_Aces, GArr_Exclude_Administrative_Aces)
                         End If
                     End If
 
