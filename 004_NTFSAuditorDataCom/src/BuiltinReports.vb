@@ -557,6 +557,9 @@ Partial Public Class BuiltinReports
             ' CType throws InvalidCastException if the value is not a ConnectionManager. Nothing
             ' is accepted and clears the stored manager.
             mobjConnectionMgr = CType(value, NTFSSecurityManagementSuiteCommon.ConnectionManager)
+            ' The DAC collectors (BuiltinReports.3 and .4) read the manager under their own names.
+            xW9ZbZ = mobjConnectionMgr
+            xcmADConnectionmanager = mobjConnectionMgr
         End Set
     End Property
 
