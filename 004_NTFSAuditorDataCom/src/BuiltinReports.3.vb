@@ -35,7 +35,7 @@ Partial Public Class BuiltinReports
 
 
             Cursor.Current = Cursors.Arrow
-            YLHfmZ = strTableName1
+            MainTable = strTableName1
             MtFKiZ = strTableName2
             Me.DatabaseName = "NTFSSABR.ark"
 
@@ -92,6 +92,7 @@ Partial Public Class BuiltinReports
             Dim strlevel() As String
             Dim objConnectInfo As Object
             ep = strTopFolder
+            strShareUNCPath = strTopFolder
             Call ShowDetailedProgressTrack("", "", "Finding domain controller. Please wait", False, False)
             ' When XstrDomainName is empty, AssignedDomainName, AssignedDomainController and the
             ' stored credentials keep the values set for an earlier folder.

@@ -79,6 +79,7 @@ Partial Public Class BuiltinReports
             ' Kept in a field so that status updates and the root-folder collection below use the
             ' same name.
             strListFolderPermissionparentfolder = strShareFolderName
+            strShareUNCPath = strShareFolderName
             ShowDetailedProgressTrack(strListFolderPermissionparentfolder, strListFolderPermissionparentfolder, "Finding domain controller.Please wait", False, False)
             If Not (String.IsNullOrEmpty(strDomainName)) Then
                 Dim lobjResourceComputerName As System.Object
@@ -304,6 +305,7 @@ Partial Public Class BuiltinReports
         Dim lblnIsLocalBinding As Boolean
         Try
             strListFolderPermissionparentfolder = strShareFolderName
+            strShareUNCPath = strShareFolderName
             ShowDetailedProgressTrack("", "", "Finding domain controller.Please wait", False, False)
             If Not (String.IsNullOrEmpty(strDomainName)) Then
                 Dim ResourceComputerName As System.Object
