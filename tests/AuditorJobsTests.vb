@@ -54,8 +54,9 @@ Public Class AuditorJobsTests
 
     ''' <summary>
     ''' Runs act while message boxes (noted), and the forms that isKept does not keep, are closed
-    ''' from inside their modal loops; a progress dialog is activated so its collector runs (Xvfb
-    ''' has no window manager to activate it). Mono does not tick a timer again while its own
+    ''' from inside their modal loops (a modal one as its Cancel would: Mono leaves a progress
+    ''' dialog open for good after a dialog its collector showed was only hidden); a progress
+    ''' dialog is activated so its collector runs (Xvfb has no window manager to activate it). Mono does not tick a timer again while its own
     ''' tick runs, so this timer is apart from the one that drives a wizard.
     ''' </summary>
     Private Sub CloseDialogsWhile(ByVal isKept As Func(Of Form, Boolean), ByVal act As Action)
@@ -74,7 +75,7 @@ Public Class AuditorJobsTests
                                               frmOpen.Visible = False
                                           ElseIf Not isKept(frmOpen) Then
                                               mMessages.Add(frmOpen.GetType().Name)
-                                              frmOpen.Visible = False
+                                              If frmOpen.Modal Then frmOpen.DialogResult = DialogResult.Cancel Else frmOpen.Visible = False
                                           End If
                                       Next
                                   End Sub
@@ -407,12 +408,18 @@ Public Class AuditorJobsTests
               End Sub)
 
         Assert.True(blnFolderStepShown)
-        Assert.Equal(New String() {"Select atleast one shared Folder"}, mMessages.ToArray())
+        ' With no domain rights here, each folder asks for an account to connect as (j), canceled.
+        Assert.Equal(New String() {"Select atleast one shared Folder", "j", "j"}, mMessages.ToArray())
         Assert.Equal(arrFolders, CType(frmReport.BRSelectionInfoObject.SharedFolderList, Object()).Cast(Of String)().ToArray())
         Assert.Equal("Status: Success", CStr(Field(frmReport, "StatusLabel").Text))
         Dim strLog As String = File.ReadAllText(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"))
         Assert.DoesNotContain("CollectAsync", strLog)
-        Assert.Contains("GetShareDACpermissionsforfolder", strLog)
+        Assert.DoesNotContain("Object reference not set", strLog)
+        ' Both folders reach their ACL read (absent here), each stored with the refusal.
+        Assert.Equal(2, System.Text.RegularExpressions.Regex.Matches(strLog, "GetACLofDACFolder\s+\S+\s+Operation is not supported on this platform").Count)
+        For Each strFolder As String In arrFolders
+            Assert.Equal(1, CInt(Scalar(mGlob.CurrentPath("NTFSSABR.ark"), "Select Count(*) from [tblFolders-Users-DACFolderPermissions] where [Folder Path] like '" & strFolder & " <%'")))
+        Next
     End Sub
 
     <Fact>
