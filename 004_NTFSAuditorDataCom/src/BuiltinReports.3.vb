@@ -35,7 +35,7 @@ Partial Public Class BuiltinReports
 
 
             Cursor.Current = Cursors.Arrow
-            YLHfmZ = strTableName1
+            MainTable = strTableName1
             MtFKiZ = strTableName2
             Me.DatabaseName = "NTFSSABR.ark"
 
@@ -45,8 +45,7 @@ Partial Public Class BuiltinReports
                 If fsTfN = False Then
                     ' The Include flags and Subfolderlevel are set on Me before
                     ' ListSubDACPermissons runs, because that method reads them to choose how
-                    ' subfolders are picked. If an Include list is Nothing or too short, the
-                    ' exception ends the whole loop in the Catch below.
+                    ' subfolders are picked.
                     Me.IncludeUpto = CBool(varEnumIncludeUptoList(i))
                     Me.IncludeAfter = CBool(varEnumIncludeAfterList(i))
                     Me.IncludeLeaf = CBool(varEnumIncludeLeafList(i))
@@ -93,6 +92,7 @@ Partial Public Class BuiltinReports
             Dim strlevel() As String
             Dim objConnectInfo As Object
             ep = strTopFolder
+            strShareUNCPath = strTopFolder
             Call ShowDetailedProgressTrack("", "", "Finding domain controller. Please wait", False, False)
             ' When XstrDomainName is empty, AssignedDomainName, AssignedDomainController and the
             ' stored credentials keep the values set for an earlier folder.

@@ -79,6 +79,7 @@ Partial Public Class BuiltinReports
             ' Kept in a field so that status updates and the root-folder collection below use the
             ' same name.
             strListFolderPermissionparentfolder = strShareFolderName
+            strShareUNCPath = strShareFolderName
             ShowDetailedProgressTrack(strListFolderPermissionparentfolder, strListFolderPermissionparentfolder, "Finding domain controller.Please wait", False, False)
             If Not (String.IsNullOrEmpty(strDomainName)) Then
                 Dim lobjResourceComputerName As System.Object
@@ -209,8 +210,6 @@ Partial Public Class BuiltinReports
             ' parallel list must hold at least as many entries as are processed.
             For lintLoopCounter = 0 To varShareFolderslist.GetUpperBound(0) - 1
                 If blnCancelLoading = True Then Exit For
-                ' The optional include lists are indexed without a Nothing check. Omitting one
-                ' throws, and the Catch then ends the whole loop, not just this share.
                 IncludeUpto = CBool(varEnumIncludeUptoList(lintLoopCounter))
                 IncludeAfter = CBool(varEnumIncludeAfterList(lintLoopCounter))
                 IncludeLeaf = CBool(varEnumIncludeLeafList(lintLoopCounter))
@@ -256,8 +255,6 @@ Partial Public Class BuiltinReports
             ' parallel list must hold at least as many entries as are processed.
             For lintLoopCounter = 0 To varShareFoldersList.GetUpperBound(0) - 1
                 If blnCancelLoading = True Then Exit For
-                ' The optional include lists are indexed without a Nothing check. Omitting one
-                ' throws, and the Catch then ends the whole loop.
                 IncludeUpto = CBool(varEnumIncludeUptoList(lintLoopCounter))
                 IncludeAfter = CBool(varEnumIncludeAfterList(lintLoopCounter))
                 IncludeLeaf = CBool(varEnumIncludeLeafList(lintLoopCounter))
@@ -308,6 +305,7 @@ Partial Public Class BuiltinReports
         Dim lblnIsLocalBinding As Boolean
         Try
             strListFolderPermissionparentfolder = strShareFolderName
+            strShareUNCPath = strShareFolderName
             ShowDetailedProgressTrack("", "", "Finding domain controller.Please wait", False, False)
             If Not (String.IsNullOrEmpty(strDomainName)) Then
                 Dim ResourceComputerName As System.Object

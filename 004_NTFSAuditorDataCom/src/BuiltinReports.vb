@@ -557,8 +557,10 @@ Partial Public Class BuiltinReports
             ' CType throws InvalidCastException if the value is not a ConnectionManager. Nothing
             ' is accepted and clears the stored manager.
             mobjConnectionMgr = CType(value, NTFSSecurityManagementSuiteCommon.ConnectionManager)
-            ' The folder, compare and vulnerability walks ask it for the domain's connection.
+            ' The folder, compare, vulnerability and DAC walks ask it for the domain's connection,
+            ' the DAC collector of BuiltinReports.4 under its own name.
             xW9ZbZ = mobjConnectionMgr
+            xcmADConnectionmanager = mobjConnectionMgr
         End Set
     End Property
 
