@@ -394,7 +394,7 @@ Public Class frmManagerReport
             ReportHelpers.LockWindowUpdate(Me.Handle.ToInt32)
             If ADConnectionManager.BackEndDatabase = 0 Then
                 'get database name here
-                strDBName = CurrentPath("PowerSearch.dat")
+                strDBName = GObj_DataHandler.DbName("Reports")
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                 strDBName = NTFS_AUDITOR & "-" & My.Computer.Name
             End If
