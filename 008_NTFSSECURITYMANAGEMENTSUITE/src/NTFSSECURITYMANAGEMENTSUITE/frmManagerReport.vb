@@ -315,6 +315,10 @@ Public Class frmManagerReport
         ' The collectors of both branches work on the data handler's grid and resource: this
         ' window's, as the other report windows bind it.
         Call SetDataHandler(Me, "Reports")
+        ' The auditor's product line of this window's exports, as the other auditor report windows set it.
+        NTFSSecurityManagementSuiteCommon.mVariables.gstrCurrentModuleName = "NTFS Security Auditor"
+        NTFSSecurityManagementSuiteCommon.mVariables.gstrCurrentModuleShortName = "NTFSSecurityAuditor"
+        NTFSSecurityManagementSuiteCommon.mVariables.gstrCurrentModuleVersion = "4.1.0"
 
         ' Both flags are evaluated, because And does not short-circuit. Only permission search
         ' reports take this branch; everything else goes to the domain/server branch.
