@@ -415,6 +415,9 @@ Public Class AuditorJobsTests
         Dim strLog As String = File.ReadAllText(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"))
         Assert.DoesNotContain("CollectAsync", strLog)
         Assert.DoesNotContain("Object reference not set", strLog)
+        ' The grid reads the database the collector stored in (no "no such table"); its query joins
+        ' each folder's row to its ACL rows, which the refused read leaves none of.
+        Assert.DoesNotContain("FillDGrid", strLog)
         ' Both folders reach their ACL read (absent here), each stored with the refusal.
         Assert.Equal(2, System.Text.RegularExpressions.Regex.Matches(strLog, "GetACLofDACFolder\s+\S+\s+Operation is not supported on this platform").Count)
         For Each strFolder As String In arrFolders
