@@ -194,8 +194,9 @@ Partial Friend Class ReportWizardForm
         cmdDomainList0.Enabled = tvwDomainReports.SelectedNode IsNot Nothing
     End Sub
 
+    ''' <summary>Add Servers… is offered once the page has a server report (its hidden tree selects the first).</summary>
     Private Sub EnableOrDisableServerCriteria()
-        cmdDomainList1.Enabled = tvwServerReports.SelectedNode IsNot Nothing
+        cmdDomainList1.Enabled = tvwServerReports.Nodes.Count > 0
     End Sub
 
     ''' <summary>The domains (or servers) chosen for the report, one row each.</summary>
@@ -215,8 +216,8 @@ Partial Friend Class ReportWizardForm
     Private Sub cmdDomainList1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdDomainList1.Click
         If tvwServerReports.SelectedNode Is Nothing Then Exit Sub
         Dim objInfo As New SearchInfo
-        objInfo.ReportName = tvwServerReports.SelectedNode.Text
-        objInfo.IsStandardReport = True
+        objInfo.ReportName = tvwServerReports.SelectedNode.Text & "|" & tvwServerReports.SelectedNode.Name
+        objInfo.ReportsTreeview = tvwServerReports
         My.Forms.EnterpriseSelectionForm.gobjReportInfo = objInfo
         My.Forms.EnterpriseSelectionForm.ShowDialog()
         If My.Forms.EnterpriseSelectionForm.tvwSelected.Nodes.Count > 0 Then
