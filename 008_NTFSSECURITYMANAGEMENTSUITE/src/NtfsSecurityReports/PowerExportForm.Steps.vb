@@ -122,13 +122,18 @@ Partial Friend Class PowerExportForm
         End If
     End Sub
 
-    ''' <summary>The task's saved shares (edit mode) in the shares grid.</summary>
-    Private Sub LoadAccountsListtoGrid(ByVal objGrid As DataGridView, ByVal strReportID As String, ByVal objShares As Collection)
+    ''' <summary>
+    ''' The task's saved shares (edit mode) in the shares grid, and in objShares by path, as the share
+    ''' picker keeps them (the folder-level save reads each grid row's entry there).
+    ''' </summary>
+    Private Sub LoadAccountsListtoGrid(ByVal objGrid As DataGridView, ByVal strReportID As String, ByRef objShares As Collection)
         Do While objGrid.Rows.Count > 1
             objGrid.Rows.RemoveAt(1)
         Loop
+        objShares = New Collection
         For Each strPath As String In ReportHelpers.GetTaskShares(gTaskSettings.TaskName, strReportID)
             objGrid.Rows.Add(strPath, True, "All", "Edit...", "Remove")
+            objShares.Add(New SharedFolderInfo With {.SharedFolderName = strPath}, strPath)
         Next
     End Sub
 
