@@ -317,34 +317,74 @@ Public Class CommonJobsTests
 
     <Fact>
     Public Sub PowerExportStandardReports_TheWizardReachesFinish()
-        ' A server report checked on the report page; Next walks its pages until it reads Finish.
+        ' A server report checked on the report page; on its page, Add Servers… opens the host
+        ' selection, which lists the configured file server (a server row of the connection list,
+        ' as the program's server configuration adds it); it is ticked and kept; Next walks on to Finish.
         Dim lstSteps As New List(Of String)
+        Dim lstServers As New List(Of String)
         Dim strReportID As String = Nothing
-        RunJob(Sub(frmMain) CObj(frmMain).RunRibbonTask("PowerExportResouceReport"), "ReportWizardForm",
-               Sub(frmWizard)
-                   Dim cmdNext As Button = Field(frmWizard, "cmdNext")
-                   Dim objReport As TreeNode = CType(Field(frmWizard, "tvwReports"), TreeView).Nodes("Shares and Resources").Nodes(0)
-                   objReport.Checked = True
-                   strReportID = objReport.Name
-                   Do While cmdNext.Text <> "&Finish" AndAlso lstSteps.Count < 8
-                       cmdNext.PerformClick()
-                       lstSteps.Add(CType(Field(frmWizard, "lblInfo"), Label).Text)
-                   Loop
-                   Field(frmWizard, "TxtTaskName").Text = "Weekly servers"
-                   ' Finish, after this tick: its message boxes are then closed as they come.
-                   If cmdNext.Text = "&Finish" Then frmWizard.BeginInvoke(New Action(AddressOf cmdNext.PerformClick)) Else frmWizard.Close()
-               End Sub, True)
+        ADConnectionManager.SaveInConnectionTable(Nothing, "FS01", "DOM", 0, True, "", True, "Connected", "", False, True)
+        Try
+            RunJob(Sub(frmMain) CObj(frmMain).RunRibbonTask("PowerExportResouceReport"), "ReportWizardForm",
+                   Sub(frmWizard)
+                       Dim cmdNext As Button = Field(frmWizard, "cmdNext")
+                       Dim objReport As TreeNode = CType(Field(frmWizard, "tvwReports"), TreeView).Nodes("Shares and Resources").Nodes(0)
+                       objReport.Checked = True
+                       strReportID = objReport.Name
+                       Do While cmdNext.Text <> "&Finish" AndAlso lstSteps.Count < 8
+                           cmdNext.PerformClick()
+                           lstSteps.Add(CType(Field(frmWizard, "lblInfo"), Label).Text)
+                           If lstSteps.Count = 1 Then
+                               ' Xvfb has no window manager to activate the dialog; its tree loads on activation.
+                               frmWizard.BeginInvoke(New Action(Sub()
+                                                                    Dim frmHosts As Form = Application.OpenForms.Cast(Of Form).First(Function(frmOpen) frmOpen.GetType().Name = "EnterpriseSelectionForm")
+                                                                    GetType(Form).GetMethod("OnActivated", ANY).Invoke(frmHosts, {EventArgs.Empty})
+                                                                    Dim tvwHosts As TreeView = Field(frmHosts, "tvwEnterprise")
+                                                                    GetType(TreeView).GetMethod("OnNodeMouseClick", ANY).Invoke(tvwHosts, {New TreeNodeMouseClickEventArgs(tvwHosts.Nodes("Configured File Servers").Nodes(0), MouseButtons.Left, 1, 0, 0)})
+                                                                    Field(frmHosts, "cmdOK").PerformClick()
+                                                                End Sub))
+                               CType(Field(frmWizard, "cmdDomainList1"), Button).PerformClick()
+                               lstServers.AddRange(CType(Field(frmWizard, "grdServers"), DataGridView).Rows.Cast(Of DataGridViewRow).Select(Function(objRow) CStr(objRow.Cells(0).Value)))
+                           End If
+                       Loop
+                       Field(frmWizard, "TxtTaskName").Text = "Weekly servers"
+                       ' Finish, after this tick: its message boxes are then closed as they come.
+                       If cmdNext.Text = "&Finish" Then frmWizard.BeginInvoke(New Action(AddressOf cmdNext.PerformClick)) Else frmWizard.Close()
+                   End Sub, True)
+        Finally
+            ADConnectionManager.ConnectionTable.Rows.Remove(ADConnectionManager.ConnectionTable.Rows.Find("FS01"))
+        End Try
 
         Assert.Equal("Step 2 of 6", lstSteps(0))
         Assert.Equal(5, lstSteps.Count)
+        Assert.Equal({"FS01"}, lstServers)
         Assert.Contains(strReportID, CType(Shell("ReportHelpers", "GetTaskReports", "Weekly servers"), List(Of String)))
+        ' The task keeps the server for the report (tblSchedules of the task database).
+        Dim objConn As Object = OpenScheduleDatabase("GObj_DataHandler")
+        Dim objRs As Object = objConn.Execute("SELECT [Src Name], [STab] FROM [tblSchedules] WHERE [TaskName] = 'Weekly servers'")
+        Dim lstStored As New List(Of String)
+        Do While Not objRs.EOF
+            lstStored.Add(objRs("Src Name").Value & "|" & objRs("STab").Value)
+            objRs.MoveNext()
+        Loop
+        objConn.Close()
+        Assert.Equal({"DDOM\FS01|" & strReportID}, lstStored)
     End Sub
 
     <Fact>
     Public Sub PowerExportTask_KeepsItsExportSettingsAndShares()
-        ' A Security Vulnerabilities task: two entries on the shares page, as the share picker adds
-        ' them (a shared folder and a whole server), export to the data folder's Export, then Finish.
+        ' A Security Vulnerabilities task: the shares page's link row opens the share picker, where
+        ' a server is typed and its shares chosen; export to the data folder's Export, then Finish.
+        ' The share enumerator's cache holds FS01's two shares, as after its last enumeration.
         Dim strExportFolder As String = mGlob.CurrentPath("Export", True)
+        Dim objConn As Object = Nothing
+        Dim objHandler As Object = mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler", ANY).GetValue(Nothing)
+        objHandler.CheckDb("Enumerator")
+        Assert.True(mGlob.OpenConnection(objConn, objHandler.DbName("Enumerator")))
+        objConn.Execute("INSERT INTO [tblShares] ([DomainName], [ServerName], [Share Name], [Share Path]) VALUES ('DDOM', '\\FS01', 'data', '\\FS01\data')")
+        objConn.Execute("INSERT INTO [tblShares] ([DomainName], [ServerName], [Share Name], [Share Path]) VALUES ('DDOM', '\\FS01', 'public', '\\FS01\public')")
+        objConn.Execute("INSERT INTO [tblStatus] ([Src], [ReportName]) VALUES ('\\FS01', 'Enumeration-Shares')")
+        objConn.Close()
         RunJob(Sub(frmMain) CObj(frmMain).RunRibbonTask("PowerExportSecurityVulnerabilities"), "PowerExportForm",
                Sub(frmWizard)
                    Dim cmdNext As Button = Field(frmWizard, "cmdNext")
@@ -353,31 +393,74 @@ Public Class CommonJobsTests
                    Field(frmWizard, "TxtTaskName").Text = "Weekly vulnerabilities"
                    cmdNext.PerformClick()
                    Dim grdFolders As DataGridView = Field(frmWizard, "grdFolders")
-                   grdFolders.Rows.Add("\\fs01\data", True, "All", "Edit...", "Remove")
-                   grdFolders.Rows.Add("fs02", True, "All", "Edit...", "Remove")
+                   frmWizard.BeginInvoke(New Action(Sub()
+                                                        Dim frmPicker As Form = Application.OpenForms.Cast(Of Form).First(Function(frmOpen) frmOpen.GetType().Name = "frmShareFolderSelection")
+                                                        Field(frmPicker, "txtComputer").Text = "DOM\FS01"
+                                                        Field(frmPicker, "cmdAdd").PerformClick()
+                                                        Field(frmPicker, "SelectAllCheckBox").Checked = True
+                                                        Field(frmPicker, "OkButton").PerformClick()
+                                                    End Sub))
+                   GetType(DataGridView).GetMethod("OnCellClick", ANY).Invoke(grdFolders, {New DataGridViewCellEventArgs(0, 0)})
                    cmdNext.PerformClick()
                    Field(frmWizard, "ChkExport").Checked = True
                    Field(frmWizard, "txtExportPath").Text = strExportFolder
-                   For intStep As Integer = 1 To 5
-                       If cmdNext.Text = "&Finish" Then Exit For
-                       cmdNext.PerformClick()
-                   Next
-                   If cmdNext.Text = "&Finish" Then frmWizard.BeginInvoke(New Action(AddressOf cmdNext.PerformClick)) Else frmWizard.Close()
+                   WalkToFinish(frmWizard)
                End Sub, True)
 
-        ' The task database keeps the report's export settings and both entries.
-        Dim objConn As Object = OpenScheduleDatabase("GObj_DataHandler")
-        Dim objRs As Object = objConn.Execute("SELECT [Export Path], [File Name] FROM [tblScheduledReports] WHERE [TaskName] = 'Weekly vulnerabilities'")
-        Assert.False(objRs.EOF)
-        Assert.Equal(strExportFolder, CStr(objRs("Export Path").Value))
+        ' The task database keeps the report's export settings.
+        objConn = OpenScheduleDatabase("GObj_DataHandler")
+        Dim objExport As Object = objConn.Execute("SELECT [Export Path], [File Name] FROM [tblScheduledReports] WHERE [TaskName] = 'Weekly vulnerabilities'")
+        Assert.False(objExport.EOF)
+        Assert.Equal(strExportFolder, CStr(objExport("Export Path").Value))
+        objConn.Close()
+
+        ' Edited and saved again (the task's stores moved back, as an edit starts): the shares
+        ' come back into the grid and their folder-level rows are written again.
+        Dim objEdit As Object = NewTask("Edit", "Weekly vulnerabilities")
+        objEdit.TaskType = 2
+        objEdit.HasReportRequiringSharesListSelection = True
+        objEdit.HasReportRequiringSpecificFolderLevelOption = True
+        Shell("ReportHelpers", "MoveDataForTaskEx", "Temp", objEdit)
+        RunJob(Sub(frmMain)
+                   Dim frmWizard As Object = Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.PowerExportForm"))
+                   frmWizard.gTaskSettings = objEdit
+                   frmWizard.ShowDialog()
+               End Sub, "PowerExportForm",
+               Sub(frmWizard)
+                   Dim tvwReports As TreeView = Field(frmWizard, "tvwReports")
+                   tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes("Report232")
+                   WalkToFinish(frmWizard)
+               End Sub)
+
+        ' The task database keeps both shares and their levels.
+        objConn = OpenScheduleDatabase("GObj_DataHandler")
+        Dim objRs As Object
         Dim lstShares As New List(Of String)
         objRs = objConn.Execute("SELECT [Folder Path], [ServerName], [IsEnumerateShare] FROM [tblSharedFoldersList] WHERE [TaskName] = 'Weekly vulnerabilities' ORDER BY [Folder Path]")
         Do While Not objRs.EOF
             lstShares.Add(objRs("Folder Path").Value & "|" & objRs("ServerName").Value & "|" & CBool(objRs("IsEnumerateShare").Value))
             objRs.MoveNext()
         Loop
+        Assert.Equal({"\\FS01\data|FS01|False", "\\FS01\public|FS01|False"}, lstShares)
+        lstShares.Clear()
+        objRs = objConn.Execute("SELECT [Folder Path] FROM [tblFolderPermSpecificLevels] WHERE [TaskName] = 'Weekly vulnerabilities' ORDER BY [Folder Path]")
+        Do While Not objRs.EOF
+            lstShares.Add(objRs("Folder Path").Value)
+            objRs.MoveNext()
+        Loop
         objConn.Close()
-        Assert.Equal({"\\fs01\data|fs01|False", "fs02|fs02|True"}, lstShares)
+        Assert.Equal({"\\FS01\data", "\\FS01\public"}, lstShares)
+        Assert.DoesNotContain("SaveFolderLevelOptionsForSecurityVulnerabilities", File.ReadAllText(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")))
+    End Sub
+
+    ''' <summary>Next until it reads Finish, then Finish after this tick (its message boxes are closed as they come).</summary>
+    Private Shared Sub WalkToFinish(ByVal frmWizard As Form)
+        Dim cmdNext As Button = Field(frmWizard, "cmdNext")
+        For intStep As Integer = 1 To 6
+            If cmdNext.Text = "&Finish" Then Exit For
+            cmdNext.PerformClick()
+        Next
+        If cmdNext.Text = "&Finish" Then frmWizard.BeginInvoke(New Action(AddressOf cmdNext.PerformClick)) Else frmWizard.Close()
     End Sub
 
     ''' <summary>The scheduled tasks' database of the list (the manager's, NTFSManagerInfo.src, or the auditor's, NTFSSAInfo.src).</summary>
