@@ -71,8 +71,9 @@ Public Class AuditorCollectorTests
         IO.File.WriteAllText(IO.Path.Combine(strRoot, "a", "a1", "f3.txt"), "x")
 
         Dim objReports As New NTFSAuditorDataCom.BuiltinReports()
+        ' The log's folder, as 015 hands it on (a data folder of the test's own, outside the walk).
+        objReports.ErrorLogFileName = IO.Path.Combine(TestData.NewSuiteDataFolder("collector"), "PelveraNTFSSecurityManagementSuiteErrorLog.Log")
         Dim strLog As String = objReports.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")
-        If IO.File.Exists(strLog) Then IO.File.Delete(strLog)
         Dim lstVisited As New List(Of String)
         Dim rtbProcessing As New Windows.Forms.RichTextBox()
         AddHandler rtbProcessing.TextChanged, Sub() lstVisited.Add(rtbProcessing.Text)

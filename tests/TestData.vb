@@ -3,6 +3,24 @@ Imports System.Reflection
 Imports System.Windows.Forms
 Imports NTFSSecurityManagementSuiteCommon
 
+<Assembly: Xunit.TestFramework("Security.Tests.ShellFirstTestFramework", "Security.Tests")>
+
+' xunit's own framework, which first makes the main program's My.Forms, as the program's start
+' does. A CreateObject that finds no class (WMI, in the collector tests) makes Mono's VB runtime
+' load the types of every assembly in the folder; in the main program that fails on the CAP forms
+' (System.Activities is not in Mono), and a My.Forms loaded after that fails for good, so a later
+' class's start (CheckMDAC's splash screen) stops at a message box.
+Public Class ShellFirstTestFramework
+    Inherits Xunit.Sdk.XunitTestFramework
+
+    Public Sub New(ByVal objMessageSink As Xunit.Abstractions.IMessageSink)
+        MyBase.New(objMessageSink)
+        Dim objShell As Assembly = Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NTFS Security Management Suite.exe"))
+        objShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+    End Sub
+
+End Class
+
 ' What several test classes set up or read back.
 Friend Module TestData
 
