@@ -272,6 +272,72 @@ Partial Public Class Reports
             bClassObj.GetDACpoliciesandRules(strReportID, WndHandle, strTables(0), strTables(1), varDomains, varServers, Nothing, Nothing, Nothing, Nothing)
         End If
 
+        ' The domain, server and account reports are collected by the auditor's report components,
+        ' as the manager's twin (019 Reports.Collect) calls them, for the sources with no status row
+        ' of the report yet, which then get one; in AD enumeration a server entry is "DOMAIN\SERVER".
+        Dim mHDb As Object = Nothing
+        Dim lstServers As New List(Of Object), lstDomains As New List(Of Object)
+        Dim strADServers As New List(Of Object), strADDomains As New List(Of Object)
+        For Each varSource As Object In IIf(IsArray(varServers), varServers, New Object() {})
+            If Trim(varSource) <> "" AndAlso Not mGlob.HasData("Select ReportStatus from tblStatus Where Src=" & mGlob.Quotes(varSource) & "And ReportName=" & mGlob.Quotes(strReportID), objDataHandler.DbName(".")) Then lstServers.Add(varSource)
+            If EnumMode = 1 And InStr(varSource, "\") Then strADServers.Add("\\" & Mid(varSource, InStr(varSource, "\") + 1)) : strADDomains.Add(Mid(varSource, 1, InStr(varSource, "\") - 1))
+        Next
+        For Each varSource As Object In IIf(IsArray(varDomains), varDomains, New Object() {})
+            If Trim(varSource) <> "" AndAlso Not mGlob.HasData("Select ReportStatus from tblStatus Where Src=" & mGlob.Quotes(varSource) & "And ReportName=" & mGlob.Quotes(strReportID), objDataHandler.DbName(".")) Then lstDomains.Add(varSource)
+        Next
+        Dim varServerList() As Object = lstServers.ToArray(), varDomainList() As Object = lstDomains.ToArray()
+        Select Case strReportID
+            Case "Report1", "Report2", "Report3", "Report4", "Report5", "Report6", "Report7"
+                mHDb = CreateObject("NTFSSecAuditorRPT.ARKStandardReports")
+            Case "Report8", "Report9", "Report10", "Report11", "Report12", "Report13", "Report15"
+                mHDb = CreateObject("ARKRpt70.UsersGroups")
+                mHDb.ReportID = strReportID
+        End Select
+        If Not IsNothing(mHDb) Then
+            mHDb.WndHandle = WndHandle
+            mHDb.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+            mHDb.DBFileName = objDataHandler.DbName(".")
+            Select Case strReportID
+                Case "Report1"
+                    If lstDomains.Count > 0 Then mHDb.GetTrustDetails(varDomainList)
+                Case "Report2"
+                    If strADServers.Count > 0 Then mHDb.GetADHostInfo(strADServers.ToArray(), strADDomains.ToArray(), False)
+                    If lstDomains.Count > 0 Then mHDb.GetHostsInfo(varDomainList)
+                Case "Report3"
+                    If strADServers.Count > 0 Then mHDb.GetADOSType(strADServers.ToArray(), strADDomains.ToArray(), False)
+                    If lstDomains.Count > 0 Then mHDb.GetOSType(varDomainList)
+                Case "Report4"
+                    If lstDomains.Count > 0 Then mHDb.GetDomainInfo(varDomainList)
+                Case "Report5"
+                    If strADServers.Count > 0 Then mHDb.GetADApplicationServers(strADServers.ToArray(), strADDomains.ToArray(), False)
+                    If lstDomains.Count > 0 Then mHDb.GetApplicationServers(varDomainList)
+                Case "Report6"
+                    If strADServers.Count > 0 Then mHDb.GetADServiceInfo(strADServers.ToArray(), strADDomains.ToArray(), False)
+                    If lstDomains.Count > 0 Then mHDb.GetServiceInfo(varDomainList)
+                Case "Report7"
+                    If strADServers.Count > 0 Then mHDb.GetADAuditStatus(strADServers.ToArray(), strADDomains.ToArray(), False)
+                    If lstDomains.Count > 0 Then mHDb.GetAuditStatus(varDomainList)
+                Case "Report8", "Report9", "Report11", "Report12"
+                    If lstServers.Count > 0 Then mHDb.GetServerUsers(varServerList, False)
+                    If lstDomains.Count > 0 Then mHDb.GetServerUsers(varDomainList, True)
+                    If strReportID = "Report8" And lstServers.Count > 0 Then mHDb.GetServerGroups(varServerList, False)
+                    If strReportID = "Report8" And lstDomains.Count > 0 Then mHDb.GetServerGroups(varDomainList, True)
+                Case "Report10"
+                    If lstServers.Count > 0 Then mHDb.GetServerGroups(varServerList, False)
+                    If lstDomains.Count > 0 Then mHDb.GetServerGroups(varDomainList, True)
+                Case "Report13"
+                    If lstServers.Count > 0 Then mHDb.GetPasswordSettings(varServerList, False)
+                    If lstDomains.Count > 0 Then mHDb.GetPasswordSettings(varDomainList, True)
+                Case "Report15"
+                    If lstServers.Count > 0 Then mHDb.GetSplLogonUsers(varServerList, False)
+                    If lstDomains.Count > 0 Then mHDb.GetSplLogonUsers(varDomainList, True)
+            End Select
+            mHDb = Nothing
+            For Each varSource As Object In varServerList.Concat(varDomainList)
+                SetReportStatus(varSource, strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("."), objDataHandler.SingleSQLDbName(".")), Nothing, Nothing)
+            Next
+        End If
+
         ' A server counts as failed when tblStatus has no row whose ReportName equals this report
         ' ID exactly. Blank server entries are skipped.
         If Not IsNothing(varServers) And IsArray(varServers) Then
