@@ -101,6 +101,29 @@ Partial Public Class RunnerTests
     End Sub
 
     <Fact>
+    Public Sub ReportScheduler_CollectsAStoredDomainReportIntoItsErrorRowAndExportsIt()
+        Dim strHome As String = Nothing
+        Dim strData As String = NewDataFolder(strHome)
+        Dim strExport As String = Path.Combine(strHome, "Export")
+        mGlob.CheckandCreateTaskSettings(Path.Combine(strData, "Schedules.XML"), "DomainServers", "MDB", True)
+        Dim objSchedule As New NTFSAuditorManager.DataHandler
+        objSchedule.GStr_Path = strData & Path.DirectorySeparatorChar
+        objSchedule.CheckDb("Schedule")
+        Execute(objSchedule.DbName("Schedule"),
+                "Insert into [tblScheduleMain] ([TaskName], [TaskType]) values ('DomainServers', 'Built-in')",
+                "Insert into [tblScheduledReports] ([TaskName], [Report Name], [Export], [Export Path], [Export Format], [Print], [Printer], [Email], [Email Format], [To Address], [From Address], [Mail Subject], [Mail Body], [SMTP Server], [Is Zip]) values ('DomainServers', 'Report3', 'Y', '" & strExport & "', 'CSV', 'N', '', 'N', '', '', '', '', '', '', 'N')",
+                "Insert into [tblSchedules] ([TaskName], [Src Name], [STab]) values ('DomainServers', 'CORP', 'Report3')")
+
+        RunScheduler("NTFSAuditorSchedule.exe", "DomainServers", strHome)
+
+        ' 015 Reports.CollectBuiltinReports ran the domain's collector (ARKStandardReports.GetOSType),
+        ' whose directory call is absent on Mono: its error row is the export's row.
+        Dim strCsv As String = File.ReadAllText(Path.Combine(Directory.GetDirectories(Path.Combine(strExport, "DomainServers")).Single(), "List of Windows Servers.csv"))
+        Assert.StartsWith("""NTFS Security Auditor v4.1.3""", strCsv)
+        Assert.Matches("""CORP"",.*""Error: ", strCsv)
+    End Sub
+
+    <Fact>
     Public Sub ReportScheduler_EndsWithoutExportForATaskMissingFromSchedulesXml()
         Dim strHome As String = Nothing
         Dim strData As String = NewDataFolder(strHome)
