@@ -375,16 +375,9 @@ Public Class CommonJobsTests
     Public Sub PowerExportTask_KeepsItsExportSettingsAndShares()
         ' A Security Vulnerabilities task: the shares page's link row opens the share picker, where
         ' a server is typed and its shares chosen; export to the data folder's Export, then Finish.
-        ' The share enumerator's cache holds FS01's two shares, as after its last enumeration.
         Dim strExportFolder As String = mGlob.CurrentPath("Export", True)
-        Dim objConn As Object = Nothing
-        Dim objHandler As Object = mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler", ANY).GetValue(Nothing)
-        objHandler.CheckDb("Enumerator")
-        Assert.True(mGlob.OpenConnection(objConn, objHandler.DbName("Enumerator")))
-        objConn.Execute("INSERT INTO [tblShares] ([DomainName], [ServerName], [Share Name], [Share Path]) VALUES ('DDOM', '\\FS01', 'data', '\\FS01\data')")
-        objConn.Execute("INSERT INTO [tblShares] ([DomainName], [ServerName], [Share Name], [Share Path]) VALUES ('DDOM', '\\FS01', 'public', '\\FS01\public')")
-        objConn.Execute("INSERT INTO [tblStatus] ([Src], [ReportName]) VALUES ('\\FS01', 'Enumeration-Shares')")
-        objConn.Close()
+        Dim objConn As Object
+        CacheShares("FS01")
         RunJob(Sub(frmMain) CObj(frmMain).RunRibbonTask("PowerExportSecurityVulnerabilities"), "PowerExportForm",
                Sub(frmWizard)
                    Dim cmdNext As Button = Field(frmWizard, "cmdNext")
@@ -451,6 +444,58 @@ Public Class CommonJobsTests
         objConn.Close()
         Assert.Equal({"\\FS01\data", "\\FS01\public"}, lstShares)
         Assert.DoesNotContain("SaveFolderLevelOptionsForSecurityVulnerabilities", File.ReadAllText(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")))
+    End Sub
+
+    <Fact>
+    Public Sub PowerExportTask_KeepsTheTickedSharesOfEveryServer()
+        ' In the share picker two servers are added, one after the other, and one share of each ticked.
+        CacheShares("FS01", "FS02")
+        RunJob(Sub(frmMain) CObj(frmMain).RunRibbonTask("PowerExportSecurityVulnerabilities"), "PowerExportForm",
+               Sub(frmWizard)
+                   Dim tvwReports As TreeView = Field(frmWizard, "tvwReports")
+                   tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes("Report232")
+                   Field(frmWizard, "TxtTaskName").Text = "Two servers"
+                   Field(frmWizard, "cmdNext").PerformClick()
+                   frmWizard.BeginInvoke(New Action(Sub()
+                                                        Dim frmPicker As Form = Application.OpenForms.Cast(Of Form).First(Function(frmOpen) frmOpen.GetType().Name = "frmShareFolderSelection")
+                                                        For Each strServer As String In {"DOM\FS01", "DOM\FS02"}
+                                                            Field(frmPicker, "txtComputer").Text = strServer
+                                                            Field(frmPicker, "cmdAdd").PerformClick()
+                                                        Next
+                                                        Dim tvwShares As TreeView = Field(frmPicker, "SharesTree")
+                                                        tvwShares.Nodes.Find("*$^&@\\FS01\data", True)(0).Checked = True
+                                                        tvwShares.Nodes.Find("*$^&@\\FS02\public", True)(0).Checked = True
+                                                        Field(frmPicker, "OkButton").PerformClick()
+                                                    End Sub))
+                   GetType(DataGridView).GetMethod("OnCellClick", ANY).Invoke(Field(frmWizard, "grdFolders"), {New DataGridViewCellEventArgs(0, 0)})
+                   WalkToFinish(frmWizard)
+               End Sub, True)
+
+        ' The task keeps the ticked shares of both servers, and no other.
+        Dim objConn As Object = OpenScheduleDatabase("GObj_DataHandler")
+        Dim objRs As Object = objConn.Execute("SELECT [Folder Path] FROM [tblSharedFoldersList] WHERE [TaskName] = 'Two servers' ORDER BY [Folder Path]")
+        Dim lstShares As New List(Of String)
+        Do While Not objRs.EOF
+            lstShares.Add(objRs("Folder Path").Value)
+            objRs.MoveNext()
+        Loop
+        objConn.Close()
+        Assert.Equal({"\\FS01\data", "\\FS02\public"}, lstShares)
+    End Sub
+
+    ''' <summary>The share enumerator's cache holding the servers' shares data and public, as after their last enumeration.</summary>
+    Private Shared Sub CacheShares(ByVal ParamArray strServers() As String)
+        Dim objConn As Object = Nothing
+        Dim objHandler As Object = mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler", ANY).GetValue(Nothing)
+        objHandler.CheckDb("Enumerator")
+        Assert.True(mGlob.OpenConnection(objConn, objHandler.DbName("Enumerator")))
+        For Each strServer As String In strServers
+            For Each strShare As String In {"data", "public"}
+                objConn.Execute("INSERT INTO [tblShares] ([DomainName], [ServerName], [Share Name], [Share Path]) VALUES ('DDOM', '\\" & strServer & "', '" & strShare & "', '\\" & strServer & "\" & strShare & "')")
+            Next
+            objConn.Execute("INSERT INTO [tblStatus] ([Src], [ReportName]) VALUES ('\\" & strServer & "', 'Enumeration-Shares')")
+        Next
+        objConn.Close()
     End Sub
 
     ''' <summary>Next until it reads Finish, then Finish after this tick (its message boxes are closed as they come).</summary>

@@ -350,7 +350,8 @@ Public Class frmShareFolderSelection
                 If strHostNames.EndsWith(",") Then
                     strHostNames = strHostNames.Remove(Len(strHostNames) - 1, 1)
                 End If
-                colSharedFoldersInfo = New Collection
+                ' Kept across Adds: it lists the shares of every server in the tree.
+                If colSharedFoldersInfo Is Nothing Then colSharedFoldersInfo = New Collection
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     mobjConnSQL = CreateObject("ADODB.Connection")
                     blnIsOpen = ReportHelpers.OpenConnection(mobjConnSQL, strDBName)

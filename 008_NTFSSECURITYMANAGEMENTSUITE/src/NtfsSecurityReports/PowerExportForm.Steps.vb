@@ -101,8 +101,8 @@ Partial Friend Class PowerExportForm
     End Sub
 
     ''' <summary>
-    ''' The shares grid's link row opens the share picker; the chosen servers and shared folders are
-    ''' added (path, include sub-folders, level, options link, remove link) and kept by path.
+    ''' The shares grid's link row opens the share picker; the shared folders ticked there, of every
+    ''' server, are added (path, include sub-folders, level, options link, remove link) and kept by path.
     ''' </summary>
     Private Sub grdFolders_CellClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles grdFolders.CellClick
         If e.RowIndex < 0 OrElse CStr(grdFolders.Rows(e.RowIndex).Cells(0).Value & "") <> "Click here to add server or shared folder" Then Exit Sub
@@ -114,6 +114,7 @@ Partial Friend Class PowerExportForm
         If objSharesByServer.ShowDialog() = System.Windows.Forms.DialogResult.OK AndAlso objSharesByServer.colSharedFoldersInfo IsNot Nothing Then
             If _selectedAccounts Is Nothing Then _selectedAccounts = New Collection
             For Each objFolderInfo As SharedFolderInfo In objSharesByServer.colSharedFoldersInfo
+                If Not objSharesByServer.SharesTree.Nodes.Find("*$^&@" & objFolderInfo.SharedFolderName, True)(0).Checked Then Continue For
                 If Not ReportHelpers.ListItemPresentBR(grdFolders, objFolderInfo.SharedFolderName) Then
                     grdFolders.Rows.Add(objFolderInfo.SharedFolderName, True, "All", "Edit...", "Remove")
                     _selectedAccounts.Add(objFolderInfo, objFolderInfo.SharedFolderName)
