@@ -407,8 +407,9 @@ Public Class CommonJobsTests
         Assert.Equal(strExportFolder, CStr(objExport("Export Path").Value))
         objConn.Close()
 
-        ' Edited and saved again (the task's stores moved back, as an edit starts): the shares
-        ' come back into the grid and their folder-level rows are written again.
+        ' Edited and saved again (the task's stores moved back, as an edit starts): the wizard opens
+        ' on the stored report with its export settings, the shares come back into the grid and
+        ' their folder-level rows are written again.
         Dim objEdit As Object = NewTask("Edit", "Weekly vulnerabilities")
         objEdit.TaskType = 2
         objEdit.HasReportRequiringSharesListSelection = True
@@ -419,16 +420,19 @@ Public Class CommonJobsTests
                    frmWizard.gTaskSettings = objEdit
                    frmWizard.ShowDialog()
                End Sub, "PowerExportForm",
-               Sub(frmWizard)
-                   Dim tvwReports As TreeView = Field(frmWizard, "tvwReports")
-                   tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes("Report232")
-                   WalkToFinish(frmWizard)
-               End Sub)
+               Sub(frmWizard) WalkToFinish(frmWizard))
 
-        ' The task database keeps both shares and their levels.
+        ' The task database keeps the report, its export settings, both shares and their levels.
         objConn = OpenScheduleDatabase("GObj_DataHandler")
         Dim objRs As Object
         Dim lstShares As New List(Of String)
+        objRs = objConn.Execute("SELECT [Report Name], [Export], [Export Path] FROM [tblScheduledReports] WHERE [TaskName] = 'Weekly vulnerabilities'")
+        Do While Not objRs.EOF
+            lstShares.Add(objRs("Report Name").Value & "|" & objRs("Export").Value & "|" & objRs("Export Path").Value)
+            objRs.MoveNext()
+        Loop
+        Assert.Equal({"Report232|Y|" & strExportFolder}, lstShares)
+        lstShares.Clear()
         objRs = objConn.Execute("SELECT [Folder Path], [ServerName], [IsEnumerateShare] FROM [tblSharedFoldersList] WHERE [TaskName] = 'Weekly vulnerabilities' ORDER BY [Folder Path]")
         Do While Not objRs.EOF
             lstShares.Add(objRs("Folder Path").Value & "|" & objRs("ServerName").Value & "|" & CBool(objRs("IsEnumerateShare").Value))

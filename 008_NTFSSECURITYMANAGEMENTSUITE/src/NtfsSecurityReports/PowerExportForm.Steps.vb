@@ -27,7 +27,14 @@ Partial Friend Class PowerExportForm
         objRoot.Expand()
         tvwReports.SelectedNode = objRoot.Nodes(0)
         ReportHelpers.InitializeTaskGrids(grdFolders, grdSelectedAccounts)
-        If gTaskSettings.Mode <> "Create" Then TxtTaskName.Text = gTaskSettings.TaskName
+        If gTaskSettings.Mode <> "Create" Then
+            TxtTaskName.Text = gTaskSettings.TaskName
+            ' An edited task opens on its stored report, with that report's export settings.
+            For Each strID As String In ReportHelpers.GetTaskReports(gTaskSettings.TaskName)
+                If objRoot.Nodes.ContainsKey(strID) Then tvwReports.SelectedNode = objRoot.Nodes(strID)
+            Next
+            ReportHelpers.LoadTaskReport(gTaskSettings.TaskName, tvwReports.SelectedNode.Name, _exportState)
+        End If
         txtExportPath.Text = mGlob.CurrentPath("Export", True)
         cbofileformat.SelectedIndex = 0
         _isInitialized2 = True
@@ -146,8 +153,10 @@ Partial Friend Class PowerExportForm
     Private Sub GetFolderPowerReportsPrivBrowseHTML(ByVal objSettings As ExportSettings)
         ChkExport.Checked = objSettings.ExportReport
         If Not String.IsNullOrEmpty(objSettings.ExportPath) Then txtExportPath.Text = objSettings.ExportPath
+        If Not String.IsNullOrEmpty(objSettings.ExportFormat) Then cbofileformat.Text = objSettings.ExportFormat
         chkemail.Checked = objSettings.EmailReport
         txttoaddress.Text = objSettings.SentAddress
+        _additionalMailSettings.txtMailSubject.Text = objSettings.MailSubject
         chkcompress.Checked = objSettings.ISZIP
         OnExportFormatChanged(cbofileformat, EventArgs.Empty)
     End Sub

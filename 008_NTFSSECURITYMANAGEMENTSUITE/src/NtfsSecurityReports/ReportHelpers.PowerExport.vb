@@ -77,7 +77,7 @@ Partial Module ReportHelpers
     ''' <summary>
     ''' Writes one report of a Power Export task with its export, print and mail settings into
     ''' tblScheduledReports of the task database (TempScheduleInfo until the task is moved), as the
-    ''' scheduled report runner and the wizard's LoadScheduledReport read them back.
+    ''' scheduled report runner, the wizard's LoadScheduledReport and LoadTaskReport read them back.
     ''' </summary>
     Public Sub SaveTaskReport(ByVal strTaskName As String, ByVal strReportID As String, ByVal strDisplayName As String, ByVal objExport As ExportSettings)
         Dim objConn As Object = Nothing, objRs As Object = Nothing
@@ -105,6 +105,32 @@ Partial Module ReportHelpers
             objRs("Is Zip").Value = IIf(objExport.ISZIP, "Y", "N")
             objRs("Display Name").Value = strDisplayName
             objRs.Update()
+        End If
+        CloseTaskTable(objConn, objRs)
+    End Sub
+
+    ''' <summary>The export, print and mail settings SaveTaskReport wrote for a report of the task, for its edit.</summary>
+    Public Sub LoadTaskReport(ByVal strTaskName As String, ByVal strReportID As String, ByVal objExport As ExportSettings)
+        Dim objConn As Object = Nothing, objRs As Object = Nothing
+        If OpenTaskConnection("TempScheduleInfo", objConn) Then
+            objRs = ExecuteTaskSQL(objConn, "SELECT * FROM " & TaskTableName("TempScheduleInfo", "tblScheduledReports") & " WHERE [TaskName] = ? AND [Report Name] = ?", strTaskName, strReportID)
+            If Not objRs.EOF Then
+                objExport.ExportReport = (ValueOrDefault(objRs("Export").Value) = "Y")
+                objExport.ExportPath = ValueOrDefault(objRs("Export Path").Value)
+                objExport.ExportFormat = ValueOrDefault(objRs("Export Format").Value)
+                objExport.PrintReport = (ValueOrDefault(objRs("Print").Value) = "Y")
+                objExport.PrinterName = ValueOrDefault(objRs("Printer").Value)
+                objExport.FileName = ValueOrDefault(objRs("File Name").Value)
+                objExport.ReportTitle = ValueOrDefault(objRs("Report Title").Value)
+                objExport.EmailReport = (ValueOrDefault(objRs("Email").Value) = "Y")
+                objExport.EmailFormat = ValueOrDefault(objRs("Email Format").Value)
+                objExport.SentAddress = ValueOrDefault(objRs("To Address").Value)
+                objExport.FromAddress = ValueOrDefault(objRs("From Address").Value)
+                objExport.MailSubject = ValueOrDefault(objRs("Mail Subject").Value)
+                objExport.MailBody = ValueOrDefault(objRs("Mail Body").Value)
+                objExport.SMTPServer = ValueOrDefault(objRs("SMTP Server").Value)
+                objExport.ISZIP = (ValueOrDefault(objRs("Is Zip").Value) = "Y")
+            End If
         End If
         CloseTaskTable(objConn, objRs)
     End Sub
