@@ -27,7 +27,14 @@ Partial Friend Class PowerExportForm
         objRoot.Expand()
         tvwReports.SelectedNode = objRoot.Nodes(0)
         ReportHelpers.InitializeTaskGrids(grdFolders, grdSelectedAccounts)
-        If gTaskSettings.Mode <> "Create" Then TxtTaskName.Text = gTaskSettings.TaskName
+        If gTaskSettings.Mode <> "Create" Then
+            TxtTaskName.Text = gTaskSettings.TaskName
+            ' An edited task opens on its stored report, with that report's export settings.
+            For Each strID As String In ReportHelpers.GetTaskReports(gTaskSettings.TaskName)
+                If objRoot.Nodes.ContainsKey(strID) Then tvwReports.SelectedNode = objRoot.Nodes(strID)
+            Next
+            ReportHelpers.LoadTaskReport(gTaskSettings.TaskName, tvwReports.SelectedNode.Name, _exportState)
+        End If
         txtExportPath.Text = mGlob.CurrentPath("Export", True)
         cbofileformat.SelectedIndex = 0
         _isInitialized2 = True
@@ -101,8 +108,8 @@ Partial Friend Class PowerExportForm
     End Sub
 
     ''' <summary>
-    ''' The shares grid's link row opens the share picker; the chosen servers and shared folders are
-    ''' added (path, include sub-folders, level, options link, remove link) and kept by path.
+    ''' The shares grid's link row opens the share picker; the shared folders ticked there, of every
+    ''' server, are added (path, include sub-folders, level, options link, remove link) and kept by path.
     ''' </summary>
     Private Sub grdFolders_CellClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles grdFolders.CellClick
         If e.RowIndex < 0 OrElse CStr(grdFolders.Rows(e.RowIndex).Cells(0).Value & "") <> "Click here to add server or shared folder" Then Exit Sub
@@ -114,6 +121,7 @@ Partial Friend Class PowerExportForm
         If objSharesByServer.ShowDialog() = System.Windows.Forms.DialogResult.OK AndAlso objSharesByServer.colSharedFoldersInfo IsNot Nothing Then
             If _selectedAccounts Is Nothing Then _selectedAccounts = New Collection
             For Each objFolderInfo As SharedFolderInfo In objSharesByServer.colSharedFoldersInfo
+                If Not objSharesByServer.SharesTree.Nodes.Find("*$^&@" & objFolderInfo.SharedFolderName, True)(0).Checked Then Continue For
                 If Not ReportHelpers.ListItemPresentBR(grdFolders, objFolderInfo.SharedFolderName) Then
                     grdFolders.Rows.Add(objFolderInfo.SharedFolderName, True, "All", "Edit...", "Remove")
                     _selectedAccounts.Add(objFolderInfo, objFolderInfo.SharedFolderName)
@@ -145,8 +153,10 @@ Partial Friend Class PowerExportForm
     Private Sub GetFolderPowerReportsPrivBrowseHTML(ByVal objSettings As ExportSettings)
         ChkExport.Checked = objSettings.ExportReport
         If Not String.IsNullOrEmpty(objSettings.ExportPath) Then txtExportPath.Text = objSettings.ExportPath
+        If Not String.IsNullOrEmpty(objSettings.ExportFormat) Then cbofileformat.Text = objSettings.ExportFormat
         chkemail.Checked = objSettings.EmailReport
         txttoaddress.Text = objSettings.SentAddress
+        _additionalMailSettings.txtMailSubject.Text = objSettings.MailSubject
         chkcompress.Checked = objSettings.ISZIP
         OnExportFormatChanged(cbofileformat, EventArgs.Empty)
     End Sub
