@@ -56,6 +56,24 @@ Public Class ChangeAuditorJobsTests
     End Sub
 
     <Fact>
+    Public Sub AccessShareReportShowsItsRowsOnANewDataFolderBeforeAnySearch()
+        AddShareEvents(NewListenerDatabase(), {"HOST1|alice|5140|12/01/2026"}).Close()
+
+        ' HOST1's Access Share report, opened as the main window opens it after its criteria dialog.
+        Dim objSelection As New EventsReportSelectionInfo With {.EventID = "5140", .SearchEntireDB = True, .FromDate = "11/30/2026", .ToDate = "12/01/2026"}
+        objSelection.HostShareSettings.Add(New NTFSChangeAuditorDataCom.HostShareSettings With {.HostName = "HOST1", .DomainName = "DOMAIN1", .ShareList = "\\HOST1"})
+        Dim frmReport As Object = Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.EventsReportForm"), BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {"Share Activity Reports - (Shares Accessed)", [Enum].ToObject(mShell.GetType("NtfsSecurityReports.ReportHelpers+AuditReportType"), 1)}, Nothing)
+        Try
+            frmReport.EveReportSelectionInfo = objSelection
+            frmReport.Show()
+            frmReport.CollectData(False)
+            Assert.Equal({"HOST1|alice"}, CType(frmReport.grdReportData, DataGridView).Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("Host Name").Value & "|" & r.Cells("Change made by").Value))
+        Finally
+            DisposeOpenForms(mShell)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub EventSearchMovesTheChosenHostsEventsOfTheDateRangeIntoTheReportTables()
         Dim strDatabase As String = NewListenerDatabase()
         Dim objConnection As Object = AddShareEvents(strDatabase, {"HOST1|alice|5140|12/01/2026", "HOST1|bob|5142|12/01/2026", "HOST1|carol|5143|12/01/2026", "HOST1|dave|5140|11/20/2026", "HOST2|alice|5140|12/01/2026"})

@@ -185,6 +185,9 @@ Friend Class EventsReportForm
 
             If Not reportChangeSelectionInfo Is Nothing Then
                 If reportChangeSelectionInfo.HostShareSettings.Count > 0 Then
+                    ' The report tables the rows are moved into, created as the event search does.
+                    Dim objDumpTables As New ReportSearchControl With {.MDBFullPath = CurrentDatabase, .SQLDBName = SQLDatabase}
+                    objDumpTables.CheckAndCreateDumpTables()
                     With eventReports
                         .EventID = reportChangeSelectionInfo.EventID
                         .IsEntireDBSelected = reportChangeSelectionInfo.SearchEntireDB

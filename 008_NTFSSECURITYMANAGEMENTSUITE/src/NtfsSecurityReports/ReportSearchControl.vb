@@ -687,9 +687,10 @@ Friend Class ReportSearchControl
 
     ''' <summary>
     ''' Creates the three dump tables when they are missing. Failures are logged, and the later
-    ''' steps still run.
+    ''' steps still run. The events report (EventsReportForm.CollectData) calls it too, before it
+    ''' moves rows into them.
     ''' </summary>
-    Private Sub CheckAndCreateDumpTables()
+    Friend Sub CheckAndCreateDumpTables()
         Dim sChangeDumps As String = ""
         Dim sFileDumps As String = ""
         Dim ObjConnection As Object
