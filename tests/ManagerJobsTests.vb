@@ -31,7 +31,7 @@ Public Class ManagerJobsTests
     End Sub
 
     ''' <summary>A control or other member of a form, by the name its code uses.</summary>
-    Private Shared Function Field(ByVal objForm As Object, ByVal strName As String) As Object
+    Friend Shared Function Field(ByVal objForm As Object, ByVal strName As String) As Object
         Dim objType As Type = objForm.GetType()
         Do
             Dim objProperty As PropertyInfo = objType.GetProperty(strName, Members Or BindingFlags.DeclaredOnly)
@@ -47,13 +47,13 @@ Public Class ManagerJobsTests
         objForm.GetType().GetMethod(strMethod, Members).Invoke(objForm, objArgs)
     End Sub
 
-    Private Shared Sub Click(ByVal objForm As Form, ByVal strButton As String)
+    Friend Shared Sub Click(ByVal objForm As Form, ByVal strButton As String)
         CType(Field(objForm, strButton), Button).PerformClick()
         Application.DoEvents()
     End Sub
 
     ''' <summary>Presses the wizard's Next until Finish closes it (at most 10 presses).</summary>
-    Private Shared Sub NextToFinish(ByVal frmWizard As Form, ByVal strNext As String)
+    Friend Shared Sub NextToFinish(ByVal frmWizard As Form, ByVal strNext As String)
         For intStep As Integer = 1 To 10
             If Not frmWizard.Visible OrElse frmWizard.DialogResult <> DialogResult.None Then Exit For
             Click(frmWizard, strNext)
@@ -68,7 +68,7 @@ Public Class ManagerJobsTests
     ''' seen in turn); a form with no driver has
     ''' its texts kept and is hidden, which ends its ShowDialog. Returns the kept texts.
     ''' </summary>
-    Private Shared Function RunTask(ByVal strTask As String, ByVal objDrivers As Dictionary(Of String, Action(Of Form))) As List(Of String)
+    Friend Shared Function RunTask(ByVal strTask As String, ByVal objDrivers As Dictionary(Of String, Action(Of Form))) As List(Of String)
         Dim frmMain As Form = CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.MainForm")), Form)
         Dim lstShown As New List(Of String)
         Dim lstDriven As New List(Of Form)

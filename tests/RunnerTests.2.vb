@@ -1,4 +1,6 @@
 Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
 Imports NTFSSecurityManagementSuiteCommon
 Imports Xunit
 
@@ -65,6 +67,78 @@ Partial Public Class RunnerTests
         Dim strReport As String = File.ReadAllText(Path.Combine(strRun, "Revoke HR.CSV"))
         Assert.Contains("New Permission(s): Modify"",""Allow""", strReport)
         Assert.DoesNotContain("earlier-run", strReport)
+    End Sub
+
+    <Fact>
+    Public Sub ManagerScheduler_RunsTheRevokeTaskTheWizardStoredWithRunLater()
+        Dim strHome As String = Nothing
+        Dim strData As String = NewDataFolder(strHome)
+        Dim strHR As String = Directory.CreateDirectory(Path.Combine(strHome, "Shares", "HR")).FullName
+        Dim strSales As String = Directory.CreateDirectory(Path.Combine(strHome, "Shares", "Sales")).FullName
+        ' The main program's start on this data folder: its task databases and My.Forms.
+        Dim objShell As Assembly = Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NTFS Security Management Suite.exe"))
+        Dim objStartup As Type = objShell.GetType("NtfsSecurityReports.StartupModule")
+        mGlob.CommonApplicationPath = Nothing
+        mGlob.GStr_AppPath = mGlob.CurrentPath("", True)
+        Dim objAuditorData As Object = objStartup.GetField("GObj_DataHandler").GetValue(Nothing)
+        Dim objManagerData As Object = objStartup.GetField("Gobj_Manager_DataHandler").GetValue(Nothing)
+        objAuditorData.GStr_Path = mGlob.GStr_AppPath
+        objAuditorData.CheckDb("TempScheduleInfo")
+        objManagerData.GStr_Path = mGlob.GStr_AppPath
+        objManagerData.CheckDb("Filter")
+        objShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        ' A Task Scheduler of the test's own: no task of the name exists, and registering succeeds.
+        Dim strBin As String = Directory.CreateDirectory(Path.Combine(strHome, "bin")).FullName
+        File.WriteAllText(Path.Combine(strBin, "schtasks.exe"), "#!/bin/sh" & vbLf & "[ ""$1"" != /Query ]" & vbLf)
+        Process.Start("chmod", "+x """ & Path.Combine(strBin, "schtasks.exe") & """").WaitForExit()
+        Dim strPath As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", strBin & Path.PathSeparator & strPath)
+
+        ' Revoke of two accounts' Allow Full Control on two folders and their sub-folders, Run later.
+        Dim objRevoke As New Dictionary(Of String, Action(Of Form)) From {
+            {"RevokePermissionWizard", Sub(frmWizard As Form)
+                                           CType(ManagerJobsTests.Field(frmWizard, "AccountModeRadioButton"), RadioButton).Checked = True
+                                           ManagerJobsTests.Click(frmWizard, "cmdCancel")
+                                           CType(ManagerJobsTests.Field(frmWizard, "SourceGrid"), DataGridView).Rows.Add(strHR, "", "")
+                                           CType(ManagerJobsTests.Field(frmWizard, "SourceGrid"), DataGridView).Rows.Add(strSales, "", "")
+                                           CType(ManagerJobsTests.Field(frmWizard, "ReadOnlyCheckBox"), CheckBox).Checked = True
+                                           ManagerJobsTests.Click(frmWizard, "cmdCancel")
+                                           CType(ManagerJobsTests.Field(frmWizard, "DailyRadioButton"), RadioButton).Checked = True
+                                           CType(ManagerJobsTests.Field(frmWizard, "TargetGrid"), DataGridView).Rows.Add("CORP\hr-staff")
+                                           CType(ManagerJobsTests.Field(frmWizard, "TargetGrid"), DataGridView).Rows.Add("CORP\temps")
+                                           ManagerJobsTests.Click(frmWizard, "cmdCancel")
+                                           CType(ManagerJobsTests.Field(frmWizard, "MonthlyRadioButton"), RadioButton).Checked = True
+                                           CType(ManagerJobsTests.Field(frmWizard, "CheckableFolderTree"), TreeView).Nodes(0).Checked = True
+                                           CType(ManagerJobsTests.Field(frmWizard, "IncludeSubfoldersCheckBox"), CheckBox).Checked = True
+                                           ManagerJobsTests.Click(frmWizard, "cmdCancel")
+                                           CType(ManagerJobsTests.Field(frmWizard, "OptPrimary"), RadioButton).Checked = True
+                                           CType(ManagerJobsTests.Field(frmWizard, "TxtTaskName"), TextBox).Text = "Revoke HR"
+                                           CType(ManagerJobsTests.Field(frmWizard, "txtRunas"), TextBox).Text = "CORP\admin"
+                                           ManagerJobsTests.NextToFinish(frmWizard, "cmdCancel")
+                                       End Sub},
+            {"frmPassword", Sub(frmPassword As Form)
+                                CType(ManagerJobsTests.Field(frmPassword, "txtUser"), TextBox).Text = "CORP\admin"
+                                CType(ManagerJobsTests.Field(frmPassword, "txtPassword"), TextBox).Text = "secret"
+                                CType(ManagerJobsTests.Field(frmPassword, "txtConfirm"), TextBox).Text = "secret"
+                                ManagerJobsTests.Click(frmPassword, "cmdOK")
+                            End Sub}}
+        Try
+            ManagerJobsTests.RunTask("RevokePermissions", objRevoke)
+        Finally
+            Environment.SetEnvironmentVariable("PATH", strPath)
+            DisposeOpenForms(objShell)
+        End Try
+        RunScheduler("NTFSManagerSchedule.exe", "Revoke HR", strHome)
+
+        Dim strRun As String = Directory.GetDirectories(Path.Combine(strData, "Export", "Revoke HR")).Single()
+        Dim strStatus As String = File.ReadAllText(Path.Combine(strRun, "TaskStatus.txt"))
+        Assert.Contains("Apply to sub-folders" & Environment.NewLine & "Folder/File Path:" & Environment.NewLine & "   " & strHR & Environment.NewLine & "   " & strSales & Environment.NewLine & "Accounts:" & Environment.NewLine & "   CORP\hr-staff" & Environment.NewLine & "   CORP\temps" & Environment.NewLine & "Allow permission:" & Environment.NewLine & "   Full Control", strStatus)
+        Dim strReport As String = File.ReadAllText(Path.Combine(strRun, "Revoke HR.CSV"))
+        Assert.Contains("""CORP\hr-staff  CORP\temps""", strReport)
+        Assert.Contains("New Permission(s): Full Control"",""Allow""", strReport)
+        ' The two accounts' removal reached both folders (and their sub-folders), refused at the ACL.
+        Dim strErrors As String = File.ReadAllText(Path.Combine(strData, "PelveraNTFSSecurityManagementSuiteErrorLog.Log"))
+        Assert.True(Text.RegularExpressions.Regex.Matches(strErrors, "RemoveDirectorySelectedAccounts\t\d+\tOperation is not supported on this platform").Count >= 2)
     End Sub
 
 End Class

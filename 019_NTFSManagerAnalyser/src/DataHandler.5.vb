@@ -295,6 +295,14 @@ Partial Public Class DataHandler
 
                     lobj_DAO.execute("Create Table [tblRevokeManagerFolderLevels] ([TaskName] Text(255),[ApplyUptoNlevel] Text(3),[ApplyonNlevel] Text(3),[ApplyafterNlevel] Text(3),[ApplyLeafNodes] Text(3),[Subfolderlevel] Integer,[RevokeSuffix] Text(3))", , 128S)
 
+                    ' The replace tables CreateOrUpdateTable adds to an existing file, which a revoke
+                    ' task's move (the main program's MoveDataForRevokeTask) writes from the first run.
+                    lobj_DAO.execute("Create Table [tblManagerReplaceAceTypes]    ([TaskName] Text(255), [Name] Text(25))", , 128S)
+
+                    lobj_DAO.execute("Create Table [tblManagerReplaceApplyontoOption]    ([TaskName] Text(255), [Name] Text(255), [Mode] Text(3))", , 128S)
+
+                    lobj_DAO.execute("Create Table [tblManagerReplaceSelectedEntries]  (TaskName Text(255), [User Name] Text(255), [Share Path] Text(255), [Old Permissions] Text(255))", , 128S)
+
                 Case "DomainList", "ServerList"
 
                     ' DomainList and ServerList build the same four tables. Domain names are

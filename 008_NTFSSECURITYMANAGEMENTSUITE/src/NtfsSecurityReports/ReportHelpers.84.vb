@@ -114,7 +114,7 @@ Partial Module ReportHelpers
 
     ''' <summary>
     ''' DataGridView form of the revoke save. The account comes from the first cell and the server
-    ''' from the row Tag. The placeholder prompt row is skipped.
+    ''' from the row Tag. The placeholder prompt row and the grid's new (empty) row are skipped.
     ''' </summary>
     Public Sub SaveRevokeAccountsListForScanProfileTaskSchedulerBR(ByRef objListView As DataGridView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String, ByVal strResName As String, Optional ByVal blnHideIdenticalPermissions As Boolean = True)
         '-> Declare variables
@@ -152,7 +152,7 @@ Partial Module ReportHelpers
                     '-> LOOP THROUGH LISTVIEW
                     For i = 0 To (objListView.Rows.Count - 1)
                         '-> Check if not new account row
-                        If objListView.Rows(i).Cells(0).Value = "Click here to add user or group accounts" Then Continue For
+                        If objListView.Rows(i).IsNewRow OrElse objListView.Rows(i).Cells(0).Value = "Click here to add user or group accounts" Then Continue For
                         '-> Add new
                         objRecordset.AddNew()
                         '-> Save task name

@@ -356,17 +356,90 @@ Partial Friend Class RevokePermissionWizard
         Return True
     End Function
 
-    ''' <summary>The checked task name becomes the task settings' name.</summary>
+    ''' <summary>
+    ''' The checked task name becomes the task settings' name, and the new task gets its row in the
+    ''' manager's task database (tblScheduleMain, kind "Revoke Permissions"), by which the scheduled
+    ''' runner (NTFSManagerSchedule.exe, given the name) knows it.
+    ''' </summary>
     Private Sub ValidateName(ByVal strTaskName As String, ByVal blnFolderMode As Boolean)
+        Dim objConn As Object = Nothing
+        Dim strTable As String = "[tblScheduleMain]"
         gTaskSettings.TaskName = strTaskName
+        Try
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                objConn = CreateObject("ADODB.Connection")
+                If Not ReportHelpers.OpenConnection(objConn, Gobj_Manager_DataHandler.DbName(MANAGER_INFO_DB)) Then Exit Sub
+            Else
+                strTable = "[" & ADConnectionManager.GetSQLTablesName & "InfotblScheduleMain]"
+                If Not ReportHelpers.OpenDBConnectionEx(objConn, ADConnectionManager.GetSQLDBName) Then Exit Sub
+            End If
+            ReportHelpers.ExecuteTaskSQL(objConn, "DELETE FROM " & strTable & " WHERE [TaskName] = ?", strTaskName)
+            ReportHelpers.ExecuteTaskSQL(objConn, "INSERT INTO " & strTable & " ([TaskName], [TaskType]) VALUES (?, ?)", strTaskName, REVOKE_PERMISSIONS)
+        Catch ex As Exception
+            WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "ValidateName")
+        Finally
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then ReportHelpers.CloseConnection(objConn) Else ReportHelpers.CloseDBConnectionEx(objConn)
+        End Try
     End Sub
 
-    ''' <summary>The task settings take the task's name and kind before its data is moved.</summary>
+    ''' <summary>
+    ''' The task settings take the task's name and kind, and the wizard's choices are written under
+    ''' the task's name to the temporary task store, from which MoveDataForRevokeTask("Source")
+    ''' copies them into the task database the scheduled runner reads: the task's report
+    ''' (strReportID, a CSV in the export folder), the accounts, the folders with their scope
+    ''' (sub-folders, files), the orphaned SIDs, permissions, access types and revoke options, as
+    ''' SaveSearch hands them to a run now.
+    ''' </summary>
     Private Sub ValidateTaskDetails(ByVal strTaskName As String, ByVal strReportID As String, ByVal blnFolderMode As Boolean, ByVal blnEdit As Boolean, ByVal strCategory As String, ByVal strType As String)
+        Dim objConn As Object = Nothing
+        Dim strDBName As String = Gobj_Manager_DataHandler.DbName("TempScheduleInfo")
+        Dim strResName As String = String.Empty
+        Dim strPrefix As String = "["
+        Dim strInsert As String = "INSERT INTO {0}{1}] ({2}) VALUES ({3})"
         gTaskSettings.TaskName = strTaskName
         gTaskSettings.TaskType = ReportHelpers.PermissionType.PermissionTypeRevoke
         gTaskSettings.HasReportRequiringSharesListSelection = (SourceGrid.Rows.Count > 0)
         gTaskSettings.HasReportRequiringUsersListSelection = (TargetGrid.Rows.Count > 0)
+        Try
+            If ADConnectionManager.BackEndDatabase <> mGlob.backendDatabase.MSAccess Then
+                strDBName = Gobj_Manager_DataHandler.SingleSQLDbName("TempScheduleInfo")
+                strResName = Gobj_Manager_DataHandler.GetTableResName("TempScheduleInfo")
+                strPrefix = "[" & ADConnectionManager.GetSQLTablesName & strResName
+            End If
+            ReportHelpers.SaveRevokeAccountsListForScanProfileTaskSchedulerBR(TargetGrid, strTaskName, strReportID, strDBName, strResName)
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                objConn = CreateObject("ADODB.Connection")
+                If Not ReportHelpers.OpenConnection(objConn, strDBName) Then Exit Sub
+            ElseIf Not ReportHelpers.OpenDBConnectionEx(objConn, strDBName) Then
+                Exit Sub
+            End If
+            For Each strTable As String In {"tblManagerScheduledReports", "tblRevokeManagerSharedFoldersList", "tblRevokeManagerOrphanedSIDs", "tblRevokeManagerPermissions", "tblRevokeManagerAceTypes", "tblRevokeManageroptions"}
+                ReportHelpers.ExecuteTaskSQL(objConn, "DELETE FROM " & strPrefix & strTable & "] WHERE [TaskName] = ?", strTaskName)
+            Next
+            ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, "tblManagerScheduledReports", "[TaskName], [Report Name], [Export], [Export Path], [Export Format], [File Name], [Report Title]", "?, ?, ?, ?, ?, ?, ?"), strTaskName, strReportID, "Y", CurrentPath("Export", True), "CSV", strTaskName, strCategory)
+            For Each objRow As DataGridViewRow In SourceGrid.Rows
+                If CStr(objRow.Cells(0).Value & "") = AddSharedFolderLinkText Then Continue For
+                Dim strServer As String = String.Empty
+                mGlob.GetComputerNameFromUncPath(Trim(objRow.Cells(0).Value), strServer)
+                ' The scope flags as Jet's Yes/No values (-1, 0).
+                ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, "tblRevokeManagerSharedFoldersList", "[TaskName], [ReportID], [ServerName], [Folder Path], [Folder Level], [Include subFolders], [Include Files], [DomainName]", "?, ?, ?, ?, ?, ?, ?, ?"), strTaskName, strReportID, strServer, Trim(objRow.Cells(0).Value), Subfolderlevel, CInt(ReadOnlyCheckBox.Checked), CInt(AuditCheckBox.Checked), objRow.Cells(1).Value & "")
+            Next
+            For Each strSID As String In SelectedOrphanedSID
+                ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, "tblRevokeManagerOrphanedSIDs", "[TaskName], [SID]", "?, ?"), strTaskName, strSID)
+            Next
+            For Each strPermission As String In _permissionManagerInfo.ApplyPermissions
+                ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, "tblRevokeManagerPermissions", "[TaskName], [Permissions]", "?, ?"), strTaskName, strPermission)
+            Next
+            For Each strAceType As String In GetSelectedAceType()
+                ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, "tblRevokeManagerAceTypes", "[TaskName], [Name]", "?, ?"), strTaskName, strAceType)
+            Next
+            ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, "tblRevokeManageroptions", "[TaskName], [RevokeAllAccount], [RevokeSelectedAccount], [RevokeAllAccountsoption], [RevokeSelectedAccountsoption], [RevokeAllpermissions], [RevokeSelectedpermissions], [ExactPermissionMode], [RevokeOrphanedAccount]", "?, ?, ?, ?, ?, ?, ?, ?, ?"), strTaskName, _
+                IIf(FolderModeRadioButton.Checked, "Y", "N"), IIf(DailyRadioButton.Checked, "Y", "N"), IIf(OnceRadioButton.Checked, "Y", "N"), IIf(DailyRadioButton.Checked, "Y", "N"), IIf(WeeklyRadioButton.Checked, "Y", "N"), IIf(MonthlyRadioButton.Checked, "Y", "N"), IIf(InheritPermissionsCheckBox.Checked, "Y", "N"), IIf(ScheduleRadioButton.Checked, "Y", "N"))
+        Catch ex As Exception
+            WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "ValidateTaskDetails")
+        Finally
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then ReportHelpers.CloseConnection(objConn) Else ReportHelpers.CloseDBConnectionEx(objConn)
+        End Try
     End Sub
 
     ''' <summary>
