@@ -9,7 +9,7 @@ Public Class AuditorCollectorTests
     ''' Runs 015's Collect of strReportID as its report window does (interactive, with the
     ''' program's connection manager) on two folders made for the test; returns the error log.
     ''' </summary>
-    Private Function CollectTwoFolders(ByVal strReportID As String, ByVal blnSearch As Boolean) As String
+    Private Function CollectTwoFolders(ByVal strReportID As String, ByVal blnSearch As Boolean, Optional ByVal blnIncludeErrors As Boolean = False) As String
         Dim strDataFolder As String = TestData.NewSuiteDataFolder("collector")
         ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
         Dim objData As New NTFSAuditorManager.DataHandler()
@@ -22,6 +22,7 @@ Public Class AuditorCollectorTests
         objReports.GObj_DataHandler = objData
         objReports.ConnectionMGRObject = New ConnectionManager()
         objReports.IsSearchReport = blnSearch
+        objReports.IncludeErrorDetails = blnIncludeErrors
         objReports.ReportName = "Two folders"
         Directory.CreateDirectory(Path.Combine(strDataFolder, "one"))
         Directory.CreateDirectory(Path.Combine(strDataFolder, "two"))
@@ -91,6 +92,20 @@ Public Class AuditorCollectorTests
         ' Each item's ACL read fails here (no NTFS ACLs): the item step logs it and goes on.
         Assert.Contains("GetFileObjectPermission", IO.File.ReadAllText(strLog))
         IO.Directory.Delete(strRoot, True)
+    End Sub
+
+    ''' <summary>
+    ''' The folder permissions report (211) with error details stores each folder's error row (its
+    ''' ACL read refused here) in the report database, NTFSSABR.ark.
+    ''' </summary>
+    <Fact>
+    Public Sub FolderReportStoresTheErrorRowOfEachFolderInItsDatabase()
+        Dim strLog As String = CollectTwoFolders("Report211", False, True)
+        Assert.DoesNotContain("SwapDatabase", strLog)
+        Dim objConnection As Object = CreateObject("ADODB.Connection")
+        objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSSABR.ark"))
+        Assert.Equal(2, CInt(objConnection.Execute("Select Count(*) from [tblFolders-UserGroups]").Fields(0).Value))
+        objConnection.Close()
     End Sub
 
 End Class

@@ -92,6 +92,8 @@ Partial Public Class BuiltinReports
         mStrBuiltInPermission = ""
 
         Try
+            ' The row writers open CurrentPath(DatabaseName), so it is set before any folder is walked.
+            DatabaseName = "NTFSSABR.ark"
             If varShareFoldersList.Length <= 0 Then Exit Function
 
             ' Each share folder and its subfolders down to the share's level (with the level flag
