@@ -490,4 +490,34 @@ Public Class AuditorJobsTests
         Assert.True(objInfo.IsDialogCancelled)
     End Sub
 
+    ''' <summary>
+    ''' The vulnerability window (232) on this computer's share shows the rows its table holds for
+    ''' the collected share (stored as the collector writes them, the ACL read being refused here),
+    ''' and its Export writes them.
+    ''' </summary>
+    <Fact>
+    Public Sub SecurityVulnerabilities_ShowsTheCollectedShareRowsAndExportsThem()
+        DataHandler.CheckDb("Vulnerabilities")
+        RunnerTests.Execute(DataHandler.DbName("Vulnerabilities"),
+                "Insert into [tblBrokenInheritance-Folder] ([Host Name], [Share Name], [Sub-Folders], [Folder Path], [Owner], [Full Path]) values ('localhost', 'data', 'data', '" & LocalShare & "', 'admin', '" & LocalShare & "')",
+                "Insert into [tblBrokenInheritance-FolderSecurity] ([Host Name], [SecShareName], [SecFolderName], [SecFolderPath], [User Name], [Security], [Access Type], [Object Type]) values ('localhost', 'data', 'data', '" & LocalShare & "', 'Everyone', 'Full Control', 'Allow', 'Folder')")
+        Dim frmMain As Form = RunTask("SecurityVulnerabilities", Sub(frmWizard)
+                                                                    Dim tvwReports As TreeView = Field(frmWizard, "tvwSecurityReport")
+                                                                    tvwReports.SelectedNode = tvwReports.Nodes.Find("Report232", True)(0)
+                                                                    Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                                                    Call_(frmWizard, "AddSharedFolderToListview", Field(frmWizard, "FolderGridView"), LocalShare, Field(frmWizard, "SharedFolders"), "WORKGROUP")
+                                                                    Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                                                End Sub)
+        Dim frmReport As Object = frmMain.MdiChildren.Single()
+        Assert.Equal("Status: Success", frmReport.lblStatus.Text)
+        Dim grdReport As DataGridView = frmReport.Grd1
+        Assert.Contains("Everyone", grdReport.Rows.Cast(Of DataGridViewRow).SelectMany(Function(r) r.Cells.Cast(Of DataGridViewCell)).Select(Function(c) CStr(c.Value)))
+
+        CType(Field(frmReport, "ExportButton"), ToolStripItem).PerformClick()
+        Dim strExport As String = Path.Combine(mGlob.CurrentPath("", True), frmReport.ReportHeaderName & ".html")
+        Assert.Contains("Everyone", File.ReadAllText(strExport))
+        ' The folder step names the share root it scans (strShareUNCPath) before the ACL read.
+        Assert.DoesNotContain("GetShareFolderNameFromUNCPath", File.ReadAllText(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")))
+    End Sub
+
 End Class

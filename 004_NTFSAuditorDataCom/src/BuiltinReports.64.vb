@@ -219,6 +219,8 @@ Partial Public Class BuiltinReports
                     Exit For
                 End If
                 strServerName = GetServerNameFromUNCPath(CStr(varShareFoldersList(j)))
+                ' The folder step reads the share root being scanned from strShareUNCPath.
+                strShareUNCPath = CStr(varShareFoldersList(j))
                 ' These per-share options go into shared state that the traversal helpers read, so
                 ' they must be assigned before the call below.
                 IncludeUpto = CBool(varEnumIncludeUptoList(j))

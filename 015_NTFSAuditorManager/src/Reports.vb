@@ -189,12 +189,13 @@ Partial Public Class Reports
         End Set
     End Property
 
+    ''' <summary>The folder list the latest collection enumerated (dobj_SharedFoldersArray, with its trailing empty slot).</summary>
     Public Property varEnumeratedSharedFoldersList() As Object
         Get
-            varEnumeratedSharedFoldersList = objEnumeratedSharedFoldersList
+            varEnumeratedSharedFoldersList = dobj_SharedFoldersArray
         End Get
         Set(ByVal Value As Object)
-            objEnumeratedSharedFoldersList = Value
+            dobj_SharedFoldersArray = Value
         End Set
     End Property
 
