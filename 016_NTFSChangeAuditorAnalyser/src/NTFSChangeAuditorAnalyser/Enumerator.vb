@@ -10,7 +10,9 @@ Public Class Enumerator
 
     Private connectionManagerObject As Object
     Private windowHandle As Integer
-    Private objDataHandler As DataHandler
+    ' Callers hand the auditor's DataHandler (015) or the manager's (019), so it is taken late-bound;
+    ' both name the SQL database SingleSQLDbName.
+    Private objDataHandler As Object
     Public Function CollectFolderWithDictionary(ByRef varServers As List(Of DomainUserNameandPasswordInfo), ByVal ABForced As Boolean) As Boolean
         Dim index As Short
         Dim objARK_a As Object, rsSQLConnct_a As Object, objConnection_a As Object, rsStatus_a As Object, rsErrorInfo_a As Object
@@ -34,9 +36,9 @@ Public Class Enumerator
                         Str_ServerNm_1 = String.Empty
                         Str_ServerNm_1 = objDUNPInfo_1.ServerName
                         For i As Short = 0 To UBound(VarTables)
-                            ZapSQLTable(VarTables(i), .GetSQLDbName(MODULE_NAME), "[ServerName]=" & Quotes("\\" & Str_ServerNm_1)) ' Zap all the records, when user forces it
+                            ZapSQLTable(VarTables(i), .SingleSQLDbName(MODULE_NAME), "[ServerName]=" & Quotes("\\" & Str_ServerNm_1)) ' Zap all the records, when user forces it
                         Next
-                        ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblStatus]", .GetSQLDbName(MODULE_NAME), "Src=" & Quotes("\\" & Str_ServerNm_1) & " And ReportName=" & Quotes(.CollectionKey)) ' Zap status table also for current server
+                        ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblStatus]", .SingleSQLDbName(MODULE_NAME), "Src=" & Quotes("\\" & Str_ServerNm_1) & " And ReportName=" & Quotes(.CollectionKey)) ' Zap status table also for current server
                     Next
                 End If
 
@@ -44,7 +46,7 @@ Public Class Enumerator
                     Str_ServerNm_2 = String.Empty
                     Str_ServerNm_2 = objDUNPInfo_2.ServerName
                     Str_StatusRecCheck = "Select [ReportStatus] from [" & ADConnectionManager.GetSQLTablesName & "Enumerationtblstatus] where [Src] = " & Quotes("\\" & Str_ServerNm_2) & " And [ReportName] = " & Quotes(.CollectionKey)
-                    Str_Dsn = .GetSQLDbName(MODULE_NAME)
+                    Str_Dsn = .SingleSQLDbName(MODULE_NAME)
                     If Not HasData(Str_StatusRecCheck, Str_Dsn) Then
                         IntArrNdx = IntArrNdx + 1
                         ReDim Preserve ArrServerNames_a(IntArrNdx)
@@ -73,7 +75,7 @@ Public Class Enumerator
                     objARK_a.EnumerateObjectsEx(Str_ServerNm_3, .CollectionKey, .DbName(MODULE_NAME), objDUNPInfo_3.UserName, objDUNPInfo_3.Password)
 
                     UpdateSharesWithDomainInfo(Str_ServerNm_3, .CollectionKey, _
-                                                           IIf(ADConnectionManager.BackEndDatabase = 0, .DbName(MODULE_NAME), .GetSQLDbName(MODULE_NAME)), _
+                                                           IIf(ADConnectionManager.BackEndDatabase = 0, .DbName(MODULE_NAME), .SingleSQLDbName(MODULE_NAME)), _
                                                            objDUNPInfo_3.DomainName, "Enumeration")
                 Next
 
