@@ -370,6 +370,7 @@ HandleExit:
     Public Sub ModifyListItemCheckStateBR(ByRef objListView As DataGridView, ByRef blnSelect As Boolean)
         Dim lngCounter As Short
         For lngCounter = 0 To objListView.Rows.Count - 1
+            objListView.Rows(lngCounter).Selected = blnSelect
         Next
     End Sub
 End Module
