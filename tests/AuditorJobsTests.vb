@@ -259,6 +259,40 @@ Public Class AuditorJobsTests
         Assert.True(strLog.Split(New String() {"GetFolderObjectPermissions"}, StringSplitOptions.None).Length - 1 >= 2)
     End Sub
 
+    ''' <summary>
+    ''' A server checked on the server step is handed to the share enumerator (its enumeration is
+    ''' absent here: the server's shares are put in the share cache as it writes them); Next shows
+    ''' the folder step with the shares, whose select-all box checks and clears the rows.
+    ''' </summary>
+    <Fact>
+    Public Sub BuiltinPermissionReport_CheckedServerReachesTheFolderStepWithItsShares()
+        Dim arrFolders As String() = MakeFolders("hr", "sales")
+        DataHandler.CheckDb("Enumerator")
+        RunnerTests.Execute(DataHandler.DbName("Enumerator"), arrFolders.Select(Function(strFolder) "Insert into [tblShares] ([DomainName], [ServerName], [Share Path]) values ('WORKGROUP', '\\.', '" & strFolder & "')").ToArray())
+        Dim arrRows As String() = {}, arrSelected As New List(Of Integer)
+        RunTask("BuitinPermissionsReport", Sub(frmWizard)
+                                               Dim tvwReports As TreeView = Field(frmWizard, "tvwBuiltinReport")
+                                               tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes.Find("Report211", False)(0)
+                                               Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                               ' The domain's server as the cached server list shows it, then a click on it.
+                                               Dim tvwServers As TreeView = Field(frmWizard, "tvwSharedFolderListServers")
+                                               Dim nodServer As TreeNode = tvwServers.Nodes.Add("WORKGROUP", "WORKGROUP").Nodes.Add("DWORKGROUP\.", ".", "unchecked", "unchecked")
+                                               Call_(frmWizard, "ToggleSharedFolderNode", tvwServers, New TreeNodeMouseClickEventArgs(nodServer, MouseButtons.Left, 1, 0, 0))
+                                               Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                               Dim grdFolders As DataGridView = Field(frmWizard, "grdFolders")
+                                               If CType(Field(frmWizard, "frFolders"), Control).Visible Then arrRows = grdFolders.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Value)).ToArray()
+                                               Dim chkAll As CheckBox = Field(frmWizard, "chkSelectAllFolders")
+                                               Call_(chkAll, "OnClick", EventArgs.Empty) ' a click (Mono raises no CheckStateChanged for a set Checked)
+                                               arrSelected.Add(grdFolders.Rows.Cast(Of DataGridViewRow).Count(Function(r) r.Selected))
+                                               Call_(chkAll, "OnClick", EventArgs.Empty)
+                                               arrSelected.Add(grdFolders.Rows.Cast(Of DataGridViewRow).Count(Function(r) r.Selected))
+                                           End Sub)
+
+        Assert.Equal(arrFolders, arrRows.Skip(1)) ' below the grid's "Click here to add ..." row
+        Assert.Equal({2, 0}, arrSelected.ToArray()) ' the grid itself unselects its "Click here" row
+        Assert.DoesNotContain("Specified cast", File.ReadAllText(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")))
+    End Sub
+
     <Fact>
     Public Sub SecurityVulnerabilities_SavesTheChosenShareAndCollectsIt()
         Dim objInfo As BuiltinReportSelectionInfo = Nothing
