@@ -96,7 +96,7 @@ Public Class AuditorCollectorTests
 
     ''' <summary>
     ''' The folder permissions report (211) with error details stores each folder's error row (its
-    ''' ACL read refused here) in the report database, NTFSSABR.ark.
+    ''' ACL read refused here) in the report database, NTFSSABR.ark, in its main and permission tables.
     ''' </summary>
     <Fact>
     Public Sub FolderReportStoresTheErrorRowOfEachFolderInItsDatabase()
@@ -105,6 +105,8 @@ Public Class AuditorCollectorTests
         Dim objConnection As Object = CreateObject("ADODB.Connection")
         objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSSABR.ark"))
         Assert.Equal(2, CInt(objConnection.Execute("Select Count(*) from [tblFolders-UserGroups]").Fields(0).Value))
+        ' Its permission-table row too, joined to the folder row as the report window joins them, with the full path.
+        Assert.Equal(2, CInt(objConnection.Execute("Select Count(*) From [tblFolders-UserGroups], [tblFolders-UserGroups-FolderSecurity] Where [tblFolders-UserGroups].[Host Name] = [tblFolders-UserGroups-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName And [Full Path]=[FullFolderPath]").Fields(0).Value))
         objConnection.Close()
     End Sub
 

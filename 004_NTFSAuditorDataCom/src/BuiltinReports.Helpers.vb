@@ -224,12 +224,13 @@ Partial Public Class BuiltinReports
     End Function
 
     ''' <summary>
-    ''' One permission row of the folder-permission report: host, share, folder, path as shown,
-    ''' account, rights, inherited, applies-to, account and access type, SID, memberships and the
-    ''' three detail columns, in the table's column order.
+    ''' One permission row of the folder and file permission reports, in the table's 16 columns (as
+    ''' StoreBasicFolderSecuritySQL names them): host, share, folder, path as shown, account,
+    ''' rights, inherited, applies-to, access type, SID, account type, memberships, the three
+    ''' detail columns (members, member type, sub-group members) and the full path.
     ''' </summary>
     Private Function WriteReportData(ByVal strTableName As String, ByVal strHostName As String, ByVal strShareName As String, ByVal strFolderName As String, ByVal strFolderPath As String, ByVal strAccountName As String, ByVal strRights As String, ByVal strInherited As String, ByVal strApplyTo As String, ByVal strAccountType As String, ByVal strAccessType As String, ByVal strSid As String, ByVal strMembership As String, ByVal strDetail1 As String, ByVal strDetail2 As String, ByVal strDetail3 As String, ByVal blnFullPath As Boolean, ByVal strExtraInfo As String) As Boolean
-        Return InsertReportRow(strTableName, blnFullPath, strHostName, strShareName, strFolderName, strFolderPath, strAccountName, strRights, strInherited, strApplyTo, strAccountType, strAccessType, strSid, strMembership, strDetail1, strDetail2, strDetail3)
+        Return InsertReportRow(strTableName, blnFullPath, strHostName, strShareName, strFolderName, strFolderPath, strAccountName, strRights, strInherited, strApplyTo, strAccessType, strSid, strAccountType, strMembership, strDetail1, strDetail2, strDetail3, strFolderPath)
     End Function
 
     ''' <summary>
