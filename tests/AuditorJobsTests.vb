@@ -490,4 +490,46 @@ Public Class AuditorJobsTests
         Assert.True(objInfo.IsDialogCancelled)
     End Sub
 
+    ''' <summary>
+    ''' The grid menu's Filter with two more conditions, [User Name] = 'Everyone' AND [Sub-Folders] =
+    ''' 'hr' OR [User Name] = 'admin', narrows report 211's window to the rows that meet them as
+    ''' written; Clear Filter shows all the rows again.
+    ''' </summary>
+    <Fact>
+    Public Sub BuiltinPermissionReport_GridMenuFilterJoinsItsConditionsWithAndOr()
+        DataHandler.CheckDb("Reports")
+        DataHandler.CheckDb("Filter")
+        For Each strRow As String In {"hr|Everyone", "it|admin", "sales|Everyone"}
+            Dim arrRow As String() = strRow.Split("|"c)
+            RunnerTests.Execute(DataHandler.DbName("Reports"),
+                "Insert into [tblFolders-UserGroups] ([Host Name], [Share Name], [Sub-Folders], [Folder Path], [Full Path]) values ('LOCALHOST', 'data', '" & arrRow(0) & "', '\\localhost\data', '\\localhost\data\" & arrRow(0) & "')",
+                "Insert into [tblFolders-UserGroups-FolderSecurity] ([Host Name], [SecShareName], [SecFolderName], [SecFolderPath], [User Name]) values ('LOCALHOST', 'data', '" & arrRow(0) & "', '\\localhost\data', '" & arrRow(1) & "')")
+        Next
+        Dim frmMain As Form = RunReport211OnLocalShare(Nothing)
+        Dim grdReport As DataGridView = Field(frmMain.MdiChildren.Single(), "Grd1")
+        Dim runFilter = Sub(fill As Action(Of Form))
+                            Call_(grdReport, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 10, 10, 0))
+                            RunAndDrive(frmMain, Sub() grdReport.ContextMenuStrip.Items("MnuPopupFilter").PerformClick(),
+                                        Sub(frmFilter)
+                                            Call_(frmFilter, "OnActivated", EventArgs.Empty)
+                                            fill(frmFilter)
+                                        End Sub)
+                        End Sub
+        Dim lstRows = Function() grdReport.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Value)).ToArray()
+
+        runFilter(Sub(frmFilter)
+                      For Each strCondition As String In {"cbnAdd0|3|Everyone", "cbnAdd0|1|hr", "cbnAdd1|3|admin"}
+                          Dim arrCondition As String() = strCondition.Split("|"c)
+                          Field(frmFilter, "cbField").SelectedIndex = CInt(arrCondition(1)) ' [Sub-Folders] 1, [User Name] 3
+                          Field(frmFilter, "cbValues").SelectedItem = arrCondition(2)
+                          Field(frmFilter, arrCondition(0)).PerformClick() ' AND, then OR
+                      Next
+                      Field(frmFilter, "OkButton").PerformClick()
+                  End Sub)
+        Assert.Equal({"\\localhost\data\hr", "\\localhost\data\it"}, lstRows())
+
+        runFilter(Sub(frmFilter) Field(frmFilter, "ClearFilterButton").PerformClick())
+        Assert.Equal(3, lstRows().Length)
+    End Sub
+
 End Class

@@ -328,13 +328,17 @@ End Class
 ''' </summary>
 Public Module ARK_Support
 
-    ''' <summary>The saved filter conditions, joined with " And "; empty when none is saved.</summary>
+    ''' <summary>
+    ''' The saved filter conditions in their order, as FilterForm stores them (the second and later
+    ''' begin with their own "AND " or "OR  "), joined by spaces inside one pair of parentheses, so
+    ''' an OR stays within the filter that the readers add with " And "; empty when none is saved.
+    ''' </summary>
     Public Function GetFilter(ByVal objDataHandler As Object) As String
         Dim lstConditions As New List(Of String)
         For Each strValue As String In ReadViewSetting(objDataHandler, "Select [Conditions] from [tblFilter] where [STab] = ? and [Domain Name] = ? and [Host Name] = ? order by [Sno]")
-            If Trim(strValue) <> "" Then lstConditions.Add("(" & strValue & ")")
+            If Trim(strValue) <> "" Then lstConditions.Add(strValue)
         Next
-        GetFilter = Join(lstConditions.ToArray(), " And ")
+        GetFilter = IIf(lstConditions.Count = 0, "", "(" & Join(lstConditions.ToArray(), " ") & ")")
     End Function
 
     ''' <summary>The saved column list of the view; empty when none is saved.</summary>

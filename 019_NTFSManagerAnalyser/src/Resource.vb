@@ -395,7 +395,7 @@ Public Class Resource
     ''' <summary>
     ''' Builds the report SQL in the order SELECT, FROM/WHERE, filter, GROUP BY, ORDER BY. For the
     ''' Files tab with a filter [Owner]='X' the result is "Select [Share Name], ... From tblFiles,
-    ''' tblFileSecurity Where ... And [Owner]='X' GROUP BY ... ORDER BY [SNo], [Folder/File Type]
+    ''' tblFileSecurity Where ... And ([Owner]='X') GROUP BY ... ORDER BY [SNo], [Folder/File Type]
     ''' DESC".
     ''' </summary>
     Public ReadOnly Property Query() As String
