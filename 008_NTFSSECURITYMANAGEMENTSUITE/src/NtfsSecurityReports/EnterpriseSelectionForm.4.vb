@@ -236,6 +236,8 @@ Partial Friend Class EnterpriseSelectionForm
             _isSelectionLocked = (gobjReportInfo.MaximumServerSelection = -1)
             optScanOption0.Checked = True
             FillFileServerIntoTreeview(tvwEnterprise, False)
+            ' A domain report lists the program's domains (NTFSSAMain.lst) after the file servers.
+            If gobjReportInfo.IsDomainReport Then RefreshDomainTree(Me, EventArgs.Empty)
             If _isSelectionLocked Then
                 tvwEnterprise.HideSelection = True
             Else

@@ -177,17 +177,17 @@ Partial Friend Class ReportWizardForm
                     ' IsSaving marks that the Domains node has a report with criteria. It selects
                     ' the domain-report tree.
                     If ScheduleDescription = "Domains" Then
-                        IsSaving = ReportHasCriteria(tvwReports.Nodes("Domains").FirstNode, 3)
+                        IsSaving = ReportHasCriteria(tvwReports.Nodes("Domains"), 3)
                     Else
                         IsSaving = False
                     End If
                     IsBackNavigation = False 'disable flag 
-                    ' For "Domains", objTN stays Nothing, so the loop is skipped and
-                    ' IsBackNavigation stays False.
+                    ' For "Domains", the loop starts at the category after the domain reports, so
+                    ' IsBackNavigation marks a checked server report only.
                     If ScheduleDescription <> "Domains" Then
                         objTN = tvwReports.Nodes(0) 'TV Root Node
                     Else
-                        'No action required now.
+                        objTN = tvwReports.Nodes("Domains").NextNode
                     End If
                     ' This scans the root nodes in turn and stops at the first one with criteria.
                     ' IsBackNavigation then selects the server-report tree.

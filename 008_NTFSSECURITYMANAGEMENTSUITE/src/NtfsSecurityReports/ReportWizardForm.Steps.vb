@@ -42,6 +42,8 @@ Partial Friend Class ReportWizardForm
         Else
             UpdateWizardStep()
         End If
+        ' The banner follows the step; its count of steps is known from step 2 on.
+        lblInfo.Text = "Step " & CStr(NextStepIndex) & IIf(PreviousStepIndex > 0, " of " & CStr(PreviousStepIndex), "")
         SetNext()
     End Sub
 
@@ -125,6 +127,8 @@ Partial Friend Class ReportWizardForm
             objAll.Nodes.Remove(objRoot)
             tvwReports.Nodes.Add(objRoot)
         Next
+        ' The tree holds the domain reports: step 2 shows their page when one is checked.
+        ScheduleDescription = "Domains"
         If gTaskSettings.Mode <> "Create" Then TreeViewUpdationFromDB(gTaskSettings.TaskName)
     End Sub
 
@@ -190,8 +194,9 @@ Partial Friend Class ReportWizardForm
         Return False
     End Function
 
+    ''' <summary>Add Domains… is offered once the page has a domain report (its first is selected after this runs).</summary>
     Private Sub EnableOrDisableDomainCriteria()
-        cmdDomainList0.Enabled = tvwDomainReports.SelectedNode IsNot Nothing
+        cmdDomainList0.Enabled = tvwDomainReports.Nodes.Count > 0
     End Sub
 
     ''' <summary>Add Servers… is offered once the page has a server report (its hidden tree selects the first).</summary>
@@ -214,17 +219,39 @@ Partial Friend Class ReportWizardForm
     ''' servers chosen there make the report's list.
     ''' </summary>
     Private Sub cmdDomainList1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdDomainList1.Click
-        If tvwServerReports.SelectedNode Is Nothing Then Exit Sub
+        ChooseReportHosts(tvwServerReports, grdServers, False)
+    End Sub
+
+    ''' <summary>
+    ''' Add Domains…: the same host selection for the chosen domain report, listing the program's
+    ''' domains (NTFSSAMain.lst) with check boxes; the domains ticked there make the report's list.
+    ''' </summary>
+    Private Sub cmdDomainList0_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdDomainList0.Click
+        ChooseReportHosts(tvwDomainReports, grdDomains, True)
+    End Sub
+
+    ''' <summary>
+    ''' The host selection for the report selected in objTree: its OK stores the chosen hosts as the
+    ''' report's 'Selected' rows of tblSchedules, which then fill objGrid.
+    ''' </summary>
+    Private Sub ChooseReportHosts(ByVal objTree As TreeView, ByVal objGrid As DataGridView, ByVal blnDomains As Boolean)
+        If objTree.SelectedNode Is Nothing Then Exit Sub
         Dim objInfo As New SearchInfo
-        objInfo.ReportName = tvwServerReports.SelectedNode.Text & "|" & tvwServerReports.SelectedNode.Name
-        objInfo.ReportsTreeview = tvwServerReports
+        objInfo.ReportName = objTree.SelectedNode.Text & "|" & objTree.SelectedNode.Name
+        objInfo.ReportsTreeview = objTree
+        If blnDomains Then
+            objInfo.IsDomainReport = True
+            objInfo.AllowDomainSelection = True
+            objInfo.MaximumServerSelection = -1
+            objInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
+        End If
         My.Forms.EnterpriseSelectionForm.gobjReportInfo = objInfo
         My.Forms.EnterpriseSelectionForm.ShowDialog()
         If My.Forms.EnterpriseSelectionForm.tvwSelected.Nodes.Count > 0 Then
-            ServerFolderMap(tvwServerReports.SelectedNode.Name) = My.Forms.EnterpriseSelectionForm.tvwSelected.Nodes.Cast(Of TreeNode).Select(Function(objNode) objNode.Text).ToList()
+            ServerFolderMap(objTree.SelectedNode.Name) = My.Forms.EnterpriseSelectionForm.tvwSelected.Nodes.Cast(Of TreeNode).Select(Function(objNode) objNode.Text).ToList()
         End If
         My.Forms.EnterpriseSelectionForm = Nothing
-        LoadServerGrid(grdServers, tvwServerReports.SelectedNode.Name, IsCancelled)
+        LoadDomainGrid(objGrid, objTree.SelectedNode.Name, IsCancelled)
     End Sub
 
     Private Sub LoadServerGrid(ByVal objGrid As DataGridView, ByVal strReportID As String, ByVal blnCancelled As Boolean)
