@@ -235,8 +235,10 @@ Partial Friend Class EnterpriseSelectionForm
             ' AnyEnterpriseNodeChecked walks the whole tree instead of using _checkedCount.
             _isSelectionLocked = (gobjReportInfo.MaximumServerSelection = -1)
             optScanOption0.Checked = True
+            ' A domain report lists the program's domains (NTFSSAMain.lst), with check boxes, after
+            ' the file servers.
+            If gobjReportInfo.IsDomainReport Then tvwEnterprise.CheckBoxes = True
             FillFileServerIntoTreeview(tvwEnterprise, False)
-            ' A domain report lists the program's domains (NTFSSAMain.lst) after the file servers.
             If gobjReportInfo.IsDomainReport Then RefreshDomainTree(Me, EventArgs.Empty)
             If _isSelectionLocked Then
                 tvwEnterprise.HideSelection = True

@@ -243,7 +243,6 @@ Partial Friend Class ReportWizardForm
             objInfo.IsDomainReport = True
             objInfo.AllowDomainSelection = True
             objInfo.MaximumServerSelection = -1
-            objInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
         End If
         My.Forms.EnterpriseSelectionForm.gobjReportInfo = objInfo
         My.Forms.EnterpriseSelectionForm.ShowDialog()
