@@ -109,8 +109,9 @@ Partial Public Class RunnerTests
         Dim objSchedule As New NTFSAuditorManager.DataHandler
         objSchedule.GStr_Path = strData & Path.DirectorySeparatorChar
         objSchedule.CheckDb("Schedule")
+        ' The task as the standard reports' wizard (Power Export) stores it.
         Execute(objSchedule.DbName("Schedule"),
-                "Insert into [tblScheduleMain] ([TaskName], [TaskType]) values ('DomainServers', 'Built-in')",
+                "Insert into [tblScheduleMain] ([TaskName], [TaskType]) values ('DomainServers', 'Standard')",
                 "Insert into [tblScheduledReports] ([TaskName], [Report Name], [Export], [Export Path], [Export Format], [Print], [Printer], [Email], [Email Format], [To Address], [From Address], [Mail Subject], [Mail Body], [SMTP Server], [Is Zip]) values ('DomainServers', 'Report3', 'Y', '" & strExport & "', 'CSV', 'N', '', 'N', '', '', '', '', '', '', 'N')",
                 "Insert into [tblSchedules] ([TaskName], [Src Name], [STab]) values ('DomainServers', 'CORP', 'Report3')")
 

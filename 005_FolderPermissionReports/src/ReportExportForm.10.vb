@@ -141,8 +141,10 @@ Partial Friend Class ReportExportForm
         _folderPath = _reportSource.Fields("TaskType").value
         _reportSource.Close()
 
-        ' Any other task type leaves _exportCount at 0 and falls into the first branch below.
-        If _folderPath = "Built-in" Then
+        ' Any other task type leaves _exportCount at 0 and falls into the first branch below. A
+        ' standard task of the report catalogue's IDs (as the Power Export wizard stores them) gets
+        ' their category too, 1 for the domain, user and resource reports.
+        If _folderPath = "Built-in" Or _folderPath = "Standard" Then
             GetUserAndShareListSelectionProperties(_taskName, mGlob.CurrentPath("NTFSSAInfo.src", True), _exportCount, _hasDetailFlag, _hasSummaryFlag)
         ElseIf _folderPath = "Security Vulnerabilities" Then ''securtyaudittask
             GetScheduledReportUserAndShareListProperties(_taskName, mGlob.CurrentPath("NTFSSAInfo.src", True), _hasDetailFlag, _hasSummaryFlag)

@@ -58,7 +58,9 @@ Partial Friend Class ReportExportForm
                 .GGrid = ReportGrid
             End With
 
-            If _folderPath = "Standard" Then
+            ' A standard task of the catalogue's reports (category 1) runs below as a built-in one,
+            ' through ExportReports2.
+            If _folderPath = "Standard" And _exportCount = 0 Then
                 ExportReports()
 
             ElseIf _folderPath = "Server" Then
