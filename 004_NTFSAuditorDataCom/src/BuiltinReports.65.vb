@@ -476,6 +476,7 @@ Partial Public Class BuiltinReports
                 ' elements as varShareFoldersList. Cancelling stops before the next share.
                 If Not tBoolCancel Then
                     strServerName = GetServerNameFromUNCPath(CStr(varShareFoldersList(intBFb)))
+                    strShareUNCPath = CStr(varShareFoldersList(intBFb))
                     IncludeUpto = CBool(varEnumIncludeUptoList(intBFb))
                     IncludeAfter = CBool(varEnumIncludeAfterList(intBFb))
                     IncludeLeaf = CBool(varEnumIncludeLeafList(intBFb))

@@ -488,6 +488,7 @@ Skip_dir:
                 ' scanned.
                 If Not fsTfN Then
                     strTrustee = GetServerNameFromUNCPath(varShareFoldersList(lngIndex))
+                    strShareUNCPath = CStr(varShareFoldersList(lngIndex))
                     Me.IncludeUpto = varEnumIncludeUptoList(lngIndex)
                     Me.IncludeAfter = varEnumIncludeAfterList(lngIndex)
                     Me.IncludeLeaf = varEnumIncludeLeafList(lngIndex)

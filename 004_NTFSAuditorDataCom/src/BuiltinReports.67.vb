@@ -234,6 +234,7 @@ Partial Public Class BuiltinReports
                 ' ends the run here.
                 If fsTfN = False Then
                     strSerMName = GetServerNameFromUNCPath(varShareFoldersList(intCnt))
+                    strShareUNCPath = CStr(varShareFoldersList(intCnt))
                     fo = GetExceptionalPermissions4DenyAccess(ReportId)
                     ' These shared settings must be assigned before the traversal call, because
                     ' the traversal reads them rather than taking them as parameters.

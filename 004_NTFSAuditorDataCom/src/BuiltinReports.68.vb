@@ -412,6 +412,7 @@ Partial Public Class BuiltinReports
                 ' fsTfN is not reset here. Once a cancel is seen, no further share is scanned.
                 If fsTfN = False Then
                     currentServerName = GetServerNameFromUNCPath(varShareFoldersList(varCount))
+                    strShareUNCPath = CStr(varShareFoldersList(varCount))
                     IncludeUpto = varEnumIncludeUptoList(varCount)
                     IncludeAfter = varEnumIncludeAfterList(varCount)
                     IncludeLeaf = varEnumIncludeLeafList(varCount)

@@ -57,6 +57,7 @@ Partial Public Class BuiltinReports
             For intX As Integer = 0 To varShareFoldersList.GetUpperBound(0) - 1
                 If Not blnStopEffective Then
                     strServerName = GetServerNameFromUNCPath(CStr(varShareFoldersList(intX)))
+                    strShareUNCPath = CStr(varShareFoldersList(intX))
                     ' These flags are shared state read by the subfolder walk, so they must be set
                     ' before GetVulnerabilitiesSubFolderForEveryOne is called for this share.
                     IncludeUpto = CBool(varEnumIncludeUptoList(intX))
