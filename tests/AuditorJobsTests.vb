@@ -525,27 +525,33 @@ Public Class AuditorJobsTests
     End Sub
 
     ''' <summary>
-    ''' The vulnerability window (232) on this computer's share shows the rows its table holds for
-    ''' the collected share (stored as the collector writes them, the ACL read being refused here),
-    ''' and its Export writes them.
+    ''' The vulnerability window (232) on two of this computer's shares shows the rows its table
+    ''' holds for the collected shares (stored as the collector writes them, the ACL read being
+    ''' refused here), each once, and its Export writes them.
     ''' </summary>
     <Fact>
     Public Sub SecurityVulnerabilities_ShowsTheCollectedShareRowsAndExportsThem()
         DataHandler.CheckDb("Vulnerabilities")
-        RunnerTests.Execute(DataHandler.DbName("Vulnerabilities"),
-                "Insert into [tblBrokenInheritance-Folder] ([Host Name], [Share Name], [Sub-Folders], [Folder Path], [Owner], [Full Path]) values ('localhost', 'data', 'data', '" & LocalShare & "', 'admin', '" & LocalShare & "')",
-                "Insert into [tblBrokenInheritance-FolderSecurity] ([Host Name], [SecShareName], [SecFolderName], [SecFolderPath], [User Name], [Security], [Access Type], [Object Type]) values ('localhost', 'data', 'data', '" & LocalShare & "', 'Everyone', 'Full Control', 'Allow', 'Folder')")
+        For Each strShare As String In {LocalShare, "\\localhost\hr"}
+            Dim strName As String = strShare.Substring(12)
+            RunnerTests.Execute(DataHandler.DbName("Vulnerabilities"),
+                "Insert into [tblBrokenInheritance-Folder] ([Host Name], [Share Name], [Sub-Folders], [Folder Path], [Owner], [Share Path], [Full Path]) values ('localhost', '" & strName & "', '" & strName & "', '" & strShare & "', 'admin', '" & strShare & "', '" & strShare & "')",
+                "Insert into [tblBrokenInheritance-FolderSecurity] ([Host Name], [SecShareName], [SecFolderName], [SecFolderPath], [User Name], [Security], [Access Type], [Object Type]) values ('localhost', '" & strName & "', '" & strName & "', '" & strShare & "', 'Everyone', 'Full Control', 'Allow', 'Folder')")
+        Next
         Dim frmMain As Form = RunTask("SecurityVulnerabilities", Sub(frmWizard)
                                                                     Dim tvwReports As TreeView = Field(frmWizard, "tvwSecurityReport")
                                                                     tvwReports.SelectedNode = tvwReports.Nodes.Find("Report232", True)(0)
                                                                     Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
                                                                     Call_(frmWizard, "AddSharedFolderToListview", Field(frmWizard, "FolderGridView"), LocalShare, Field(frmWizard, "SharedFolders"), "WORKGROUP")
+                                                                    Call_(frmWizard, "AddSharedFolderToListview", Field(frmWizard, "FolderGridView"), "\\localhost\hr", Field(frmWizard, "SharedFolders"), "WORKGROUP")
                                                                     Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
                                                                 End Sub)
         Dim frmReport As Object = frmMain.MdiChildren.Single()
         Assert.Equal("Status: Success", frmReport.lblStatus.Text)
         Dim grdReport As DataGridView = frmReport.Grd1
         Assert.Contains("Everyone", grdReport.Rows.Cast(Of DataGridViewRow).SelectMany(Function(r) r.Cells.Cast(Of DataGridViewCell)).Select(Function(c) CStr(c.Value)))
+        ' Each share's stored row once (its full path first): the window reads each share's rows on its own pass.
+        Assert.Equal({LocalShare, "\\localhost\hr"}, grdReport.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Value)).OrderBy(Function(v) v).ToArray())
 
         CType(Field(frmReport, "ExportButton"), ToolStripItem).PerformClick()
         Dim strExport As String = Path.Combine(mGlob.CurrentPath("", True), frmReport.ReportHeaderName & ".html")

@@ -55,7 +55,7 @@ Public Class FoundationTests
     End Sub
 
     ' A one-connection SMTP responder on this machine; gives back the lines the client sent.
-    Private Shared Function StartSmtpResponder(ByVal listener As TcpListener, ByVal rcptReply As String) As Task(Of String)
+    Friend Shared Function StartSmtpResponder(ByVal listener As TcpListener, ByVal rcptReply As String) As Task(Of String)
         Return Task.Run(Function()
                             Dim log As New StringBuilder
                             Using client As TcpClient = listener.AcceptTcpClient()

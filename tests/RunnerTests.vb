@@ -1,4 +1,9 @@
 Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Text
+Imports System.Text.RegularExpressions
+Imports System.Threading.Tasks
 Imports NTFSSecurityManagementSuiteCommon
 Imports Xunit
 
@@ -81,15 +86,18 @@ Partial Public Class RunnerTests
         Dim strFolderA As String = Directory.CreateDirectory(Path.Combine(strHome, "Shares", "A")).FullName
         Dim strFolderB As String = Directory.CreateDirectory(Path.Combine(strHome, "Shares", "B")).FullName
         mGlob.CheckandCreateTaskSettings(Path.Combine(strData, "Schedules.XML"), "Folders", "MDB", True)
+        Dim objSmtp As New TcpListener(IPAddress.Loopback, 0)
+        objSmtp.Start()
+        Dim tskMail As Task(Of String) = FoundationTests.StartSmtpResponder(objSmtp, "250 OK")
         Dim objSchedule As New NTFSAuditorManager.DataHandler
         objSchedule.GStr_Path = strData & Path.DirectorySeparatorChar
         objSchedule.CheckDb("Schedule")
         Execute(objSchedule.DbName("Schedule"),
                 "Insert into [tblScheduleMain] ([TaskName], [TaskType]) values ('Folders', 'Built-in')",
-                "Insert into [tblScheduledReports] ([TaskName], [Report Name], [Export], [Export Path], [Export Format], [Print], [Printer], [Email], [Email Format], [To Address], [From Address], [Mail Subject], [Mail Body], [SMTP Server], [Is Zip]) values ('Folders', 'Report211', 'Y', '" & strExport & "', 'CSV', 'N', '', 'N', '', '', '', '', '', '', 'N')",
+                "Insert into [tblScheduledReports] ([TaskName], [Report Name], [Export], [Export Path], [Export Format], [Print], [Printer], [Email], [Email Format], [To Address], [From Address], [Mail Subject], [Mail Body], [SMTP Server], [Is Zip]) values ('Folders', 'Report211', 'Y', '" & strExport & "', 'CSV', 'N', '', 'Y', 'CSV', 'admin@example.test', 'auditor@example.test', 'Folders', 'Attached.', '127.0.0.1:" & CType(objSmtp.LocalEndpoint, IPEndPoint).Port & "', 'N')",
                 "Insert into [tblSharedFoldersList] ([TaskName], [ReportID], [ServerName], [Folder Path], [Folder Level], [Include subFolders]) values ('Folders', 'Report211', 'SRV', '" & strFolderA & "', 0, True)",
                 "Insert into [tblSharedFoldersList] ([TaskName], [ReportID], [ServerName], [Folder Path], [Folder Level], [Include subFolders]) values ('Folders', 'Report211', 'SRV', '" & strFolderB & "', 0, True)",
-                "Insert into [tblFolderPermReportLevelOptions] ([TaskName], [ReportID], [Hide Identical Permissions], [Include Membership], [Include SID], [CanValidate], [SkipCollection], [CanHighlight], [IncludeErrors], [ExcludeInheritance], [Include Member], [Unknown], [Disabled], [Expired], [Include Files]) values ('Folders', 'Report211', 'N', 'N', 'N', 'N', 'N', 'F', True, 'F', 'N', False, False, False, 'N')")
+                "Insert into [tblFolderPermReportLevelOptions] ([TaskName], [ReportID], [Hide Identical Permissions], [Include Membership], [Include SID], [CanValidate], [SkipCollection], [CanHighlight], [IncludeErrors], [ExcludeInheritance], [Include Member], [Unknown], [Disabled], [Expired], [Include Files]) values ('Folders', 'Report211', 'N', 'N', 'N', 'N', 'N', 'F', 'True', 'F', 'N', False, False, False, 'N')")
 
         RunScheduler("NTFSAuditorSchedule.exe", "Folders", strHome)
 
@@ -97,7 +105,17 @@ Partial Public Class RunnerTests
         ' and the report was exported under the product's name and version.
         Dim strRun As String = Directory.GetDirectories(Path.Combine(strExport, "Folders")).Single()
         Assert.Contains("GetFolderObjectPermissions", File.ReadAllText(Path.Combine(strRun, "PelveraNTFSSecurityManagementSuiteErrorLog.Log")))
-        Assert.StartsWith("""NTFS Security Auditor v4.1.3""", File.ReadAllText(Path.Combine(strRun, "List of permissions for folders.csv")))
+        Dim strCsv As String = File.ReadAllText(Path.Combine(strRun, "List of permissions for folders.csv"))
+        Assert.StartsWith("""NTFS Security Auditor v4.1.3""", strCsv)
+        ' With error details on, each folder's error row is listed once, in the export and in the
+        ' report mailed to the task's SMTP server (its attachment, base64).
+        Assert.True(tskMail.Wait(30000))
+        Assert.Contains("RCPT TO:<admin@example.test>", tskMail.Result)
+        Dim strMailed As String = Encoding.UTF8.GetString(Convert.FromBase64String(Regex.Match(tskMail.Result, "filename=""List of permissions for folders.csv""\s+([A-Za-z0-9+/=\s]+?)\s+--").Groups(1).Value))
+        For Each strFolder As String In {strFolderA, strFolderB}
+            Assert.Equal(1, Regex.Matches(strCsv, "^""" & Regex.Escape(strFolder) & " <", RegexOptions.Multiline).Count)
+            Assert.Equal(1, Regex.Matches(strMailed, "^""" & Regex.Escape(strFolder) & " <", RegexOptions.Multiline).Count)
+        Next
     End Sub
 
     <Fact>

@@ -221,7 +221,7 @@ Partial Public Class BuiltinReports
         Dim Blnstatus As Boolean
         Dim strSharePath As String = String.Empty
         Dim strTrimmedPath As String = String.Empty
-        Dim strShareFolderPath As String = String.Empty
+        Dim strShareFolderPath As String = strShareUNCPath
         Try
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Dim strSqlName As String
@@ -250,7 +250,8 @@ Partial Public Class BuiltinReports
                         Using MDBcmd As New OleDbCommand(strSqlName, Conn)
                             MDBcmd.CommandTimeout = 0
                             ' Seven values fill the seven columns in order. [Share Path] receives
-                            ' strShareFolderPath, which stays String.Empty in this method.
+                            ' strShareFolderPath, the share root being walked (strShareUNCPath), as
+                            ' StoreFileProperties writes it: the report queries select a folder's rows by it.
                             AddTextParameters(MDBcmd, HostName, shareFoldername, Foldername, strSharePath, strTypeAssignedFrom, strShareFolderPath, FolderPath)
                             MDBcmd.ExecuteNonQuery()
                             Blnstatus = True

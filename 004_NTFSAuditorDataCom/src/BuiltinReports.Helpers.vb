@@ -357,7 +357,7 @@ Partial Public Class BuiltinReports
     Private Function ServerBasedCircums(ByVal tableName As String, ByVal HostName As String, ByVal shareFoldername As String, ByVal Foldername As String, ByVal FolderPath As String, ByVal strTypeAssignedFrom As String, ByVal strExtraInfo1 As String, ByVal strExtraInfo2 As String, ByVal bFullPath As Boolean) As Boolean
         Dim strSharePath As String = String.Empty
         GetLocationPath(FolderPath, strSharePath, bFullPath)
-        Return ExecuteSQLNonQueryForNTFSDataCom(ADConnectionManager.GetSQLDBName(), "Insert into [" + ADConnectionManager.GetSQLDBName() + "].dbo." + tableName + "([Host Name],[Share Name],[Sub-Folders],[Folder Path],[Owner],[Share Path],[Full Path]) values (@p0,@p1,@p2,@p3,@p4,@p5,@p6)", "StoreFolderPropertiesSQL", HostName, shareFoldername, Foldername, strSharePath, strTypeAssignedFrom, strExtraInfo1, FolderPath)
+        Return ExecuteSQLNonQueryForNTFSDataCom(ADConnectionManager.GetSQLDBName(), "Insert into [" + ADConnectionManager.GetSQLDBName() + "].dbo." + tableName + "([Host Name],[Share Name],[Sub-Folders],[Folder Path],[Owner],[Share Path],[Full Path]) values (@p0,@p1,@p2,@p3,@p4,@p5,@p6)", "StoreFolderPropertiesSQL", HostName, shareFoldername, Foldername, strSharePath, strTypeAssignedFrom, strShareUNCPath, FolderPath)
     End Function
 
     ''' <summary>Runs one statement the report writers built against the Access report database strDatabase, with arrValues as its parameters.</summary>

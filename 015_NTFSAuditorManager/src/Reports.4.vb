@@ -7,7 +7,8 @@ Partial Public Class Reports
 
     ''' <summary>
     ''' Name read by every query property. The FROM clause comes from GetSQL, which, like ordering
-    ''' and grouping, follows objDataHandler.GStr_Tab.
+    ''' and grouping, follows objDataHandler.GStr_Tab, and selects the rows of the folder last set
+    ''' by PutUNCFolderPathName (every folder's rows while none is set).
     ''' </summary>
     Private bStr_Tab As String
 
@@ -328,12 +329,12 @@ Partial Public Class Reports
                 ' earlier output. The same formatted list is then both the select list and the
                 ' sort key.
                 CustomFields = mf_FormatCustomFields(CustomFields)
-                Query = "Select  " & CustomFields & GetSQL() & FilterString & Str_Query & GroupBy &
+                Query = "Select  " & CustomFields & GetSQL(strUNCFolderPathName) & FilterString & Str_Query & GroupBy &
                     " ORDER BY " & CustomFields
             Else
                 ' & turns Nothing from GroupBy or OrderBy into an empty string. A report with no
                 ' default order therefore gets no ORDER BY clause, and the query still builds.
-                Query = "Select  " & Fields & GetSQL() & FilterString & Str_Query & GroupBy & OrderBy
+                Query = "Select  " & Fields & GetSQL(strUNCFolderPathName) & FilterString & Str_Query & GroupBy & OrderBy
             End If
         End Get
     End Property
@@ -351,7 +352,7 @@ Partial Public Class Reports
 
             ' Leaves out both FilterString and the user filter, and always selects Fields. OrderBy
             ' still switches to " ORDER BY " & CustomFields when that is set.
-            QueryWithOutFilterAndCustomFields = "Select  " & Fields & GetSQL() & GroupBy & OrderBy
+            QueryWithOutFilterAndCustomFields = "Select  " & Fields & GetSQL(strUNCFolderPathName) & GroupBy & OrderBy
         End Get
     End Property
 
@@ -377,9 +378,9 @@ Partial Public Class Reports
             End If
             If Not String.IsNullOrWhiteSpace(CustomFields) Then
                 CustomFields = mf_FormatCustomFields(CustomFields)
-                QueryWithoutOrder = "Select  " & CustomFields & GetSQL() & FilterString & Str_Query
+                QueryWithoutOrder = "Select  " & CustomFields & GetSQL(strUNCFolderPathName) & FilterString & Str_Query
             Else
-                QueryWithoutOrder = "Select  " & Fields & GetSQL() & FilterString & Str_Query
+                QueryWithoutOrder = "Select  " & Fields & GetSQL(strUNCFolderPathName) & FilterString & Str_Query
             End If
 
         End Get
@@ -396,10 +397,10 @@ Partial Public Class Reports
 
             If Not String.IsNullOrWhiteSpace(CustomFields) Then
                 CustomFields = mf_FormatCustomFields(CustomFields)
-                QueryWithoutReportFilter = "Select  " & CustomFields & GetSQL() & FilterString
+                QueryWithoutReportFilter = "Select  " & CustomFields & GetSQL(strUNCFolderPathName) & FilterString
 
             Else
-                QueryWithoutReportFilter = "Select  " & Fields & GetSQL() & FilterString
+                QueryWithoutReportFilter = "Select  " & Fields & GetSQL(strUNCFolderPathName) & FilterString
 
             End If
         End Get
@@ -414,9 +415,9 @@ Partial Public Class Reports
                 CustomFields = mf_FormatCustomFields(CustomFields)
                 ' No WHERE text is produced here, yet grouping and ordering are kept. Custom
                 ' fields sort in the order they are listed.
-                QueryWithoutFilter = "Select  " & CustomFields & GetSQL() & GroupBy & " ORDER BY " & CustomFields
+                QueryWithoutFilter = "Select  " & CustomFields & GetSQL(strUNCFolderPathName) & GroupBy & " ORDER BY " & CustomFields
             Else
-                QueryWithoutFilter = "Select  " & Fields & GetSQL() & GroupBy & OrderBy
+                QueryWithoutFilter = "Select  " & Fields & GetSQL(strUNCFolderPathName) & GroupBy & OrderBy
             End If
         End Get
     End Property

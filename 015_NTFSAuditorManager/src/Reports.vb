@@ -517,7 +517,8 @@ Partial Public Class Reports
     End Property
 
     Sub PutUNCFolderPathName(ByVal strPath As String)
-        ' The path is stored as given, with no check for empty or malformed UNC form.
+        ' The path is stored as given, with no check for empty or malformed UNC form. Every query
+        ' property then reads the rows of this folder (GetSQL's [Share Path] or path condition).
         strUNCFolderPathName = strPath
     End Sub
 
