@@ -372,52 +372,78 @@ Public Class CommonJobsTests
     End Sub
 
     <Fact>
-    Public Sub PowerExportStandardReports_ADomainReportTakesItsDomainsOnTheDomainPage()
-        ' "List of Windows Servers" checked: Next shows the domain page, whose Add Domains… lists the
-        ' program's domains (NTFSSAMain.lst, as the domain enumeration keeps them); CORP is ticked and
-        ' kept; Next walks on to Finish, the banner following the steps.
+    Public Sub PowerExportStandardReports_DomainAndServerReportsTakeTheirHostsOnTheirPages()
+        ' "List of Windows Servers" and the Share Report checked: Next shows the domain page, whose
+        ' Add Domains… lists the program's domains (NTFSSAMain.lst, as the domain enumeration keeps
+        ' them); CORP is ticked and kept; the server page's Add Servers… lists the configured file
+        ' server, which is ticked and kept; Next walks on to Finish, the banner following the steps.
         Dim objConn As Object = Nothing
         Assert.True(mGlob.OpenConnection(objConn, mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler", ANY).GetValue(Nothing).DbName("DomainList")))
         objConn.Execute("INSERT INTO [tblDomains] ([Domain Name]) VALUES ('CORP')")
         objConn.Close()
         Dim lstSteps As New List(Of String)
         Dim lstDomains As New List(Of String)
-        RunJob(Sub(frmMain) CObj(frmMain).RunRibbonTask("PowerExportResouceReport"), "ReportWizardForm",
-               Sub(frmWizard)
-                   Dim cmdNext As Button = Field(frmWizard, "cmdNext")
-                   CType(Field(frmWizard, "tvwReports"), TreeView).Nodes("Domains").Nodes("Report3").Checked = True
-                   Do While cmdNext.Text <> "&Finish" AndAlso lstSteps.Count < 8
-                       cmdNext.PerformClick()
-                       lstSteps.Add(CType(Field(frmWizard, "lblInfo"), Label).Text)
-                       If CType(Field(frmWizard, "fraDomainReport"), Control).Visible Then
-                           frmWizard.BeginInvoke(New Action(Sub()
-                                                                Dim frmHosts As Form = Application.OpenForms.Cast(Of Form).First(Function(frmOpen) frmOpen.GetType().Name = "EnterpriseSelectionForm")
-                                                                GetType(Form).GetMethod("OnActivated", ANY).Invoke(frmHosts, {EventArgs.Empty})
-                                                                Dim tvwHosts As TreeView = Field(frmHosts, "tvwEnterprise")
-                                                                For Each objDomain As TreeNode In tvwHosts.Nodes.Cast(Of TreeNode).Where(Function(objNode) objNode.Text = "CORP").ToList()
-                                                                    objDomain.Checked = True
-                                                                    GetType(TreeView).GetMethod("OnNodeMouseClick", ANY).Invoke(tvwHosts, {New TreeNodeMouseClickEventArgs(objDomain, MouseButtons.Left, 1, 0, 0)})
-                                                                Next
-                                                                ' A refusal's message box is closed from its own loop; the dialog then too.
-                                                                frmHosts.BeginInvoke(New Action(Sub() Application.OpenForms.Cast(Of Form).Where(Function(frmOpen) frmOpen.GetType().Name = "MessageBoxForm").ToList().ForEach(Sub(frmBox) frmBox.Close())))
-                                                                Field(frmHosts, "cmdOK").PerformClick()
-                                                                frmHosts.Close()
-                                                            End Sub))
-                           CType(Field(frmWizard, "cmdDomainList0"), Button).PerformClick()
-                           lstDomains.AddRange(CType(Field(frmWizard, "grdDomains"), DataGridView).Rows.Cast(Of DataGridViewRow).Select(Function(objRow) CStr(objRow.Cells(0).Value)))
-                       End If
-                   Loop
-                   Field(frmWizard, "TxtTaskName").Text = "Weekly domains"
-                   If cmdNext.Text = "&Finish" Then frmWizard.BeginInvoke(New Action(AddressOf cmdNext.PerformClick)) Else frmWizard.Close()
-               End Sub, True)
+        Dim lstServers As New List(Of String)
+        ADConnectionManager.SaveInConnectionTable(Nothing, "FS01", "DOM", 0, True, "", True, "Connected", "", False, True)
+        Try
+            RunJob(Sub(frmMain) CObj(frmMain).RunRibbonTask("PowerExportResouceReport"), "ReportWizardForm",
+                   Sub(frmWizard)
+                       Dim cmdNext As Button = Field(frmWizard, "cmdNext")
+                       CType(Field(frmWizard, "tvwReports"), TreeView).Nodes("Domains").Nodes("Report3").Checked = True
+                       CType(Field(frmWizard, "tvwReports"), TreeView).Nodes("Shares and Resources").Nodes("Report16").Checked = True
+                       Do While cmdNext.Text <> "&Finish" AndAlso lstSteps.Count < 8
+                           cmdNext.PerformClick()
+                           lstSteps.Add(CType(Field(frmWizard, "lblInfo"), Label).Text)
+                           If CType(Field(frmWizard, "fraDomainReport"), Control).Visible Then
+                               frmWizard.BeginInvoke(New Action(Sub()
+                                                                    Dim frmHosts As Form = Application.OpenForms.Cast(Of Form).First(Function(frmOpen) frmOpen.GetType().Name = "EnterpriseSelectionForm")
+                                                                    GetType(Form).GetMethod("OnActivated", ANY).Invoke(frmHosts, {EventArgs.Empty})
+                                                                    Dim tvwHosts As TreeView = Field(frmHosts, "tvwEnterprise")
+                                                                    For Each objDomain As TreeNode In tvwHosts.Nodes.Cast(Of TreeNode).Where(Function(objNode) objNode.Text = "CORP").ToList()
+                                                                        objDomain.Checked = True
+                                                                        GetType(TreeView).GetMethod("OnNodeMouseClick", ANY).Invoke(tvwHosts, {New TreeNodeMouseClickEventArgs(objDomain, MouseButtons.Left, 1, 0, 0)})
+                                                                    Next
+                                                                    ' A refusal's message box is closed from its own loop; the dialog then too.
+                                                                    frmHosts.BeginInvoke(New Action(Sub() Application.OpenForms.Cast(Of Form).Where(Function(frmOpen) frmOpen.GetType().Name = "MessageBoxForm").ToList().ForEach(Sub(frmBox) frmBox.Close())))
+                                                                    Field(frmHosts, "cmdOK").PerformClick()
+                                                                    frmHosts.Close()
+                                                                End Sub))
+                               CType(Field(frmWizard, "cmdDomainList0"), Button).PerformClick()
+                               lstDomains.AddRange(CType(Field(frmWizard, "grdDomains"), DataGridView).Rows.Cast(Of DataGridViewRow).Select(Function(objRow) CStr(objRow.Cells(0).Value)))
+                           ElseIf CType(Field(frmWizard, "fraServerReport"), Control).Visible Then
+                               ' Nothing to drive when no dialog opens (no report selected on the page).
+                               frmWizard.BeginInvoke(New Action(Sub()
+                                                                    Dim frmHosts As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(frmOpen) frmOpen.GetType().Name = "EnterpriseSelectionForm")
+                                                                    If frmHosts Is Nothing Then Exit Sub
+                                                                    GetType(Form).GetMethod("OnActivated", ANY).Invoke(frmHosts, {EventArgs.Empty})
+                                                                    Dim tvwHosts As TreeView = Field(frmHosts, "tvwEnterprise")
+                                                                    GetType(TreeView).GetMethod("OnNodeMouseClick", ANY).Invoke(tvwHosts, {New TreeNodeMouseClickEventArgs(tvwHosts.Nodes("Configured File Servers").Nodes(0), MouseButtons.Left, 1, 0, 0)})
+                                                                    Field(frmHosts, "cmdOK").PerformClick()
+                                                                End Sub))
+                               CType(Field(frmWizard, "cmdDomainList1"), Button).PerformClick()
+                               lstServers.AddRange(CType(Field(frmWizard, "grdServers"), DataGridView).Rows.Cast(Of DataGridViewRow).Select(Function(objRow) CStr(objRow.Cells(0).Value)))
+                           End If
+                       Loop
+                       Field(frmWizard, "TxtTaskName").Text = "Weekly domains"
+                       If cmdNext.Text = "&Finish" Then frmWizard.BeginInvoke(New Action(AddressOf cmdNext.PerformClick)) Else frmWizard.Close()
+                   End Sub, True)
+        Finally
+            ADConnectionManager.ConnectionTable.Rows.Remove(ADConnectionManager.ConnectionTable.Rows.Find("FS01"))
+        End Try
 
-        Assert.Equal({"Step 2 of 6", "Step 3 of 6", "Step 4 of 6", "Step 5 of 6", "Step 6 of 6"}, lstSteps)
+        Assert.Equal({"Step 2 of 7", "Step 3 of 7", "Step 4 of 7", "Step 5 of 7", "Step 6 of 7", "Step 7 of 7"}, lstSteps)
         Assert.Equal({"CORP"}, lstDomains)
-        ' Stored where the scheduled run reads the task's domains (tblSchedules of the task database).
+        Assert.Equal({"FS01"}, lstServers)
+        ' Stored where the scheduled run reads the task's domains and servers (tblSchedules of the task database).
         objConn = OpenScheduleDatabase("GObj_DataHandler")
-        Dim objRs As Object = objConn.Execute("SELECT [Src Name], [STab] FROM [tblSchedules] WHERE [TaskName] = 'Weekly domains'")
-        Assert.Equal("CORP|Report3", objRs("Src Name").Value & "|" & objRs("STab").Value)
+        Dim objRs As Object = objConn.Execute("SELECT [Src Name], [STab] FROM [tblSchedules] WHERE [TaskName] = 'Weekly domains' ORDER BY [STab]")
+        Dim lstStored As New List(Of String)
+        Do While Not objRs.EOF
+            lstStored.Add(objRs("Src Name").Value & "|" & objRs("STab").Value)
+            objRs.MoveNext()
+        Loop
         objConn.Close()
+        Assert.Equal({"DDOM\FS01|Report16", "CORP|Report3"}, lstStored)
     End Sub
 
     <Fact>

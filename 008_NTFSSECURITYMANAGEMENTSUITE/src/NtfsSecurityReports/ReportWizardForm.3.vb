@@ -202,6 +202,7 @@ Partial Friend Class ReportWizardForm
                     If IsBackNavigation Then
                         VisibleTrueorFalse1(False)
                         PopulateReportTree(tvwServerReports)
+                        IsLoadingReports = True
                     End If
                 End If
 
