@@ -356,6 +356,51 @@ Public Class ManagerJobsTests
         Assert.Contains("|Allow|This folder and subfolders|", strHistory)
     End Sub
 
+    <Fact>
+    Public Sub Revoke_ReplaceModeOfASavedSearchReplacesItsEntriesWithTheNewPermissions()
+        Dim strShare2 As String = mShare & "2"
+        Directory.CreateDirectory(strShare2)
+        ' A saved Revoke template and the entries stored under its name, as Saved Templates and the
+        ' wizard read them (CORP\alice's entry on one folder, Everyone's on the other).
+        Dim objData As Object = mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler").GetValue(Nothing)
+        objData.CheckDb("Permission Manager")
+        RunnerTests.Execute(objData.DbName("Permission Manager"),
+                "Insert into [tblRevokeSearchReports] ([TaskName], [Description]) values ('HR entries', 'HR')",
+                "Insert into [tblReplaceSelectedEntries] ([TaskName], [User Name], [Share Path], [Old Permissions]) values ('HR entries', 'CORP\alice', '" & mShare & "', 'Read')",
+                "Insert into [tblReplaceSelectedEntries] ([TaskName], [User Name], [Share Path], [Old Permissions]) values ('HR entries', 'Everyone', '" & strShare2 & "', 'Read')")
+        ' Saved Templates, Edit: the third revoke option on both folders (the entries grid cannot read
+        ' their ACLs here), Allow Modify onto this folder, subfolders and files, Run now; then Yes to
+        ' running the changes.
+        Dim objSteps As New Dictionary(Of String, Action(Of Form)) From {
+            {"frmPermissionsTemplate", Sub(frmTemplates As Form)
+                                           CType(Field(frmTemplates, "lstSavedReports"), ListView).Items("HR entries").Selected = True
+                                           Click(frmTemplates, "EditButton")
+                                           frmTemplates.Visible = False
+                                       End Sub},
+            {"RevokePermissionWizard", Sub(frmWizard As Form)
+                                           CType(Field(frmWizard, "OptInherit"), RadioButton).Checked = True
+                                           Click(frmWizard, "cmdCancel")
+                                           CType(Field(frmWizard, "SourceGrid"), DataGridView).Rows.Add(mShare, "", "")
+                                           CType(Field(frmWizard, "SourceGrid"), DataGridView).Rows.Add(strShare2, "", "")
+                                           Click(frmWizard, "cmdCancel")
+                                           Click(frmWizard, "cmdCancel")
+                                           CType(Field(frmWizard, "FolderTree"), TreeView).Nodes(1).Checked = True
+                                           ' The designer's OptDenyAccess is the "Allow" button.
+                                           CType(Field(frmWizard, "OptDenyAccess"), RadioButton).Checked = True
+                                           CType(Field(frmWizard, "CboScope"), ComboBox).SelectedIndex = 1
+                                           Click(frmWizard, "cmdCancel")
+                                           CType(Field(frmWizard, "OptSecondary"), RadioButton).Checked = True
+                                           NextToFinish(frmWizard, "cmdCancel")
+                                       End Sub},
+            {"MessageBoxForm", Sub(frmBox As Form) frmBox.DialogResult = DialogResult.Yes}}
+        RunTask("SavedTemplates", objSteps)
+
+        ' Each entry reached 020's replacement with its account, refused at the ACL.
+        Dim strErrors As String = File.ReadAllText(Path.Combine(mDataFolder, "PelveraNTFSSecurityManagementSuiteErrorLog.Log"))
+        Assert.Equal(2, Regex.Matches(strErrors, "Permission Manager-ReplaceExistPermissionInDirectory\t\d+\tOperation is not supported on this platform").Count)
+        Assert.Contains("replace them with new permissions." & vbCrLf & "Folder\File path:" & vbCrLf & "   " & mShare & vbCrLf & "   " & strShare2 & vbCrLf & "Selected Accounts:" & vbCrLf & "   CORP\alice" & vbCrLf & "   Everyone" & vbCrLf & "Allow permission:" & vbCrLf & "   Modify" & vbCrLf & "Applyonto type: This folder, subfolders and files", ActivityLog())
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         DisposeOpenForms(mShell)
     End Sub

@@ -69,13 +69,13 @@ Partial Public Class RunnerTests
         Assert.DoesNotContain("earlier-run", strReport)
     End Sub
 
-    <Fact>
-    Public Sub ManagerScheduler_RunsTheRevokeTaskTheWizardStoredWithRunLater()
-        Dim strHome As String = Nothing
-        Dim strData As String = NewDataFolder(strHome)
-        Dim strHR As String = Directory.CreateDirectory(Path.Combine(strHome, "Shares", "HR")).FullName
-        Dim strSales As String = Directory.CreateDirectory(Path.Combine(strHome, "Shares", "Sales")).FullName
-        ' The main program's start on this data folder: its task databases and My.Forms.
+    ''' <summary>
+    ''' The main program's start on the data folder (its task databases and My.Forms), the Revoke
+    ''' wizard's steps up to Run later, then Run later as task "Revoke HR" (run as CORP\admin, under a
+    ''' Task Scheduler of the test's own: no task of the name exists, registering succeeds) and the
+    ''' task's run by NTFSManagerSchedule.exe. Returns the run's export folder.
+    ''' </summary>
+    Private Function RunRevokeTaskStoredWithRunLater(ByVal strHome As String, ByVal strData As String, ByVal objSteps As Action(Of Form)) As String
         Dim objShell As Assembly = Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NTFS Security Management Suite.exe"))
         Dim objStartup As Type = objShell.GetType("NtfsSecurityReports.StartupModule")
         mGlob.CommonApplicationPath = Nothing
@@ -87,30 +87,15 @@ Partial Public Class RunnerTests
         objManagerData.GStr_Path = mGlob.GStr_AppPath
         objManagerData.CheckDb("Filter")
         objShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
-        ' A Task Scheduler of the test's own: no task of the name exists, and registering succeeds.
         Dim strBin As String = Directory.CreateDirectory(Path.Combine(strHome, "bin")).FullName
         File.WriteAllText(Path.Combine(strBin, "schtasks.exe"), "#!/bin/sh" & vbLf & "[ ""$1"" != /Query ]" & vbLf)
         Process.Start("chmod", "+x """ & Path.Combine(strBin, "schtasks.exe") & """").WaitForExit()
         Dim strPath As String = Environment.GetEnvironmentVariable("PATH")
         Environment.SetEnvironmentVariable("PATH", strBin & Path.PathSeparator & strPath)
 
-        ' Revoke of two accounts' Allow Full Control on two folders and their sub-folders, Run later.
         Dim objRevoke As New Dictionary(Of String, Action(Of Form)) From {
             {"RevokePermissionWizard", Sub(frmWizard As Form)
-                                           CType(ManagerJobsTests.Field(frmWizard, "AccountModeRadioButton"), RadioButton).Checked = True
-                                           ManagerJobsTests.Click(frmWizard, "cmdCancel")
-                                           CType(ManagerJobsTests.Field(frmWizard, "SourceGrid"), DataGridView).Rows.Add(strHR, "", "")
-                                           CType(ManagerJobsTests.Field(frmWizard, "SourceGrid"), DataGridView).Rows.Add(strSales, "", "")
-                                           CType(ManagerJobsTests.Field(frmWizard, "ReadOnlyCheckBox"), CheckBox).Checked = True
-                                           ManagerJobsTests.Click(frmWizard, "cmdCancel")
-                                           CType(ManagerJobsTests.Field(frmWizard, "DailyRadioButton"), RadioButton).Checked = True
-                                           CType(ManagerJobsTests.Field(frmWizard, "TargetGrid"), DataGridView).Rows.Add("CORP\hr-staff")
-                                           CType(ManagerJobsTests.Field(frmWizard, "TargetGrid"), DataGridView).Rows.Add("CORP\temps")
-                                           ManagerJobsTests.Click(frmWizard, "cmdCancel")
-                                           CType(ManagerJobsTests.Field(frmWizard, "MonthlyRadioButton"), RadioButton).Checked = True
-                                           CType(ManagerJobsTests.Field(frmWizard, "CheckableFolderTree"), TreeView).Nodes(0).Checked = True
-                                           CType(ManagerJobsTests.Field(frmWizard, "IncludeSubfoldersCheckBox"), CheckBox).Checked = True
-                                           ManagerJobsTests.Click(frmWizard, "cmdCancel")
+                                           objSteps(frmWizard)
                                            CType(ManagerJobsTests.Field(frmWizard, "OptPrimary"), RadioButton).Checked = True
                                            CType(ManagerJobsTests.Field(frmWizard, "TxtTaskName"), TextBox).Text = "Revoke HR"
                                            CType(ManagerJobsTests.Field(frmWizard, "txtRunas"), TextBox).Text = "CORP\admin"
@@ -129,8 +114,35 @@ Partial Public Class RunnerTests
             DisposeOpenForms(objShell)
         End Try
         RunScheduler("NTFSManagerSchedule.exe", "Revoke HR", strHome)
+        Return Directory.GetDirectories(Path.Combine(strData, "Export", "Revoke HR")).Single()
+    End Function
 
-        Dim strRun As String = Directory.GetDirectories(Path.Combine(strData, "Export", "Revoke HR")).Single()
+    <Fact>
+    Public Sub ManagerScheduler_RunsTheRevokeTaskTheWizardStoredWithRunLater()
+        Dim strHome As String = Nothing
+        Dim strData As String = NewDataFolder(strHome)
+        Dim strHR As String = Directory.CreateDirectory(Path.Combine(strHome, "Shares", "HR")).FullName
+        Dim strSales As String = Directory.CreateDirectory(Path.Combine(strHome, "Shares", "Sales")).FullName
+
+        ' Revoke of two accounts' Allow Full Control on two folders and their sub-folders, Run later.
+        Dim strRun As String = RunRevokeTaskStoredWithRunLater(strHome, strData,
+            Sub(frmWizard As Form)
+                CType(ManagerJobsTests.Field(frmWizard, "AccountModeRadioButton"), RadioButton).Checked = True
+                ManagerJobsTests.Click(frmWizard, "cmdCancel")
+                CType(ManagerJobsTests.Field(frmWizard, "SourceGrid"), DataGridView).Rows.Add(strHR, "", "")
+                CType(ManagerJobsTests.Field(frmWizard, "SourceGrid"), DataGridView).Rows.Add(strSales, "", "")
+                CType(ManagerJobsTests.Field(frmWizard, "ReadOnlyCheckBox"), CheckBox).Checked = True
+                ManagerJobsTests.Click(frmWizard, "cmdCancel")
+                CType(ManagerJobsTests.Field(frmWizard, "DailyRadioButton"), RadioButton).Checked = True
+                CType(ManagerJobsTests.Field(frmWizard, "TargetGrid"), DataGridView).Rows.Add("CORP\hr-staff")
+                CType(ManagerJobsTests.Field(frmWizard, "TargetGrid"), DataGridView).Rows.Add("CORP\temps")
+                ManagerJobsTests.Click(frmWizard, "cmdCancel")
+                CType(ManagerJobsTests.Field(frmWizard, "MonthlyRadioButton"), RadioButton).Checked = True
+                CType(ManagerJobsTests.Field(frmWizard, "CheckableFolderTree"), TreeView).Nodes(0).Checked = True
+                CType(ManagerJobsTests.Field(frmWizard, "IncludeSubfoldersCheckBox"), CheckBox).Checked = True
+                ManagerJobsTests.Click(frmWizard, "cmdCancel")
+            End Sub)
+
         Dim strStatus As String = File.ReadAllText(Path.Combine(strRun, "TaskStatus.txt"))
         Assert.Contains("Apply to sub-folders" & Environment.NewLine & "Folder/File Path:" & Environment.NewLine & "   " & strHR & Environment.NewLine & "   " & strSales & Environment.NewLine & "Accounts:" & Environment.NewLine & "   CORP\hr-staff" & Environment.NewLine & "   CORP\temps" & Environment.NewLine & "Allow permission:" & Environment.NewLine & "   Full Control", strStatus)
         Dim strReport As String = File.ReadAllText(Path.Combine(strRun, "Revoke HR.CSV"))
@@ -139,6 +151,38 @@ Partial Public Class RunnerTests
         ' The two accounts' removal reached both folders (and their sub-folders), refused at the ACL.
         Dim strErrors As String = File.ReadAllText(Path.Combine(strData, "PelveraNTFSSecurityManagementSuiteErrorLog.Log"))
         Assert.True(Text.RegularExpressions.Regex.Matches(strErrors, "RemoveDirectorySelectedAccounts\t\d+\tOperation is not supported on this platform").Count >= 2)
+    End Sub
+
+    <Fact>
+    Public Sub ManagerScheduler_RunsTheRevokeTaskWithTheScopeChosenInTheWizard()
+        Dim strHome As String = Nothing
+        Dim strData As String = NewDataFolder(strHome)
+        Dim strHR As String = Directory.CreateDirectory(Path.Combine(strHome, "Shares", "HR")).FullName
+        Dim strSales As String = Directory.CreateDirectory(Path.Combine(strHome, "Shares", "Sales")).FullName
+
+        ' CORP\alice's and Everyone's Allow Modify on two folders, their sub-folders and files.
+        Dim strRun As String = RunRevokeTaskStoredWithRunLater(strHome, strData,
+            Sub(frmWizard As Form)
+                CType(ManagerJobsTests.Field(frmWizard, "AccountModeRadioButton"), RadioButton).Checked = True
+                ManagerJobsTests.Click(frmWizard, "cmdCancel")
+                CType(ManagerJobsTests.Field(frmWizard, "SourceGrid"), DataGridView).Rows.Add(strHR, "", "")
+                CType(ManagerJobsTests.Field(frmWizard, "SourceGrid"), DataGridView).Rows.Add(strSales, "", "")
+                CType(ManagerJobsTests.Field(frmWizard, "ReadOnlyCheckBox"), CheckBox).Checked = True
+                CType(ManagerJobsTests.Field(frmWizard, "AuditCheckBox"), CheckBox).Checked = True
+                ManagerJobsTests.Click(frmWizard, "cmdCancel")
+                CType(ManagerJobsTests.Field(frmWizard, "DailyRadioButton"), RadioButton).Checked = True
+                CType(ManagerJobsTests.Field(frmWizard, "TargetGrid"), DataGridView).Rows.Add("CORP\alice")
+                CType(ManagerJobsTests.Field(frmWizard, "TargetGrid"), DataGridView).Rows.Add("Everyone")
+                ManagerJobsTests.Click(frmWizard, "cmdCancel")
+                CType(ManagerJobsTests.Field(frmWizard, "MonthlyRadioButton"), RadioButton).Checked = True
+                CType(ManagerJobsTests.Field(frmWizard, "CheckableFolderTree"), TreeView).Nodes(1).Checked = True
+                CType(ManagerJobsTests.Field(frmWizard, "IncludeSubfoldersCheckBox"), CheckBox).Checked = True
+                ManagerJobsTests.Click(frmWizard, "cmdCancel")
+            End Sub)
+
+        Assert.Contains("Applyonto type: This folder, subfolders and files", File.ReadAllText(Path.Combine(strRun, "TaskStatus.txt")))
+        ' The CSV writes the commas inside a value as spaces.
+        Assert.Contains("""Allow"",""This folder  subfolders and files""", File.ReadAllText(Path.Combine(strRun, "Revoke HR.CSV")))
     End Sub
 
 End Class

@@ -387,8 +387,9 @@ Partial Friend Class RevokePermissionWizard
     ''' the task's name to the temporary task store, from which MoveDataForRevokeTask("Source")
     ''' copies them into the task database the scheduled runner reads: the task's report
     ''' (strReportID, a CSV in the export folder), the accounts, the folders with their scope
-    ''' (sub-folders, files), the orphaned SIDs, permissions, access types and revoke options, as
-    ''' SaveSearch hands them to a run now.
+    ''' (sub-folders, files), the orphaned SIDs, permissions, access types, revoke options and Apply
+    ''' onto and, replacing, the entries and their new access type, as SaveSearch hands them to a
+    ''' run now.
     ''' </summary>
     Private Sub ValidateTaskDetails(ByVal strTaskName As String, ByVal strReportID As String, ByVal blnFolderMode As Boolean, ByVal blnEdit As Boolean, ByVal strCategory As String, ByVal strType As String)
         Dim objConn As Object = Nothing
@@ -413,7 +414,7 @@ Partial Friend Class RevokePermissionWizard
             ElseIf Not ReportHelpers.OpenDBConnectionEx(objConn, strDBName) Then
                 Exit Sub
             End If
-            For Each strTable As String In {"tblManagerScheduledReports", "tblRevokeManagerSharedFoldersList", "tblRevokeManagerOrphanedSIDs", "tblRevokeManagerPermissions", "tblRevokeManagerAceTypes", "tblRevokeManageroptions"}
+            For Each strTable As String In {"tblManagerScheduledReports", "tblRevokeManagerSharedFoldersList", "tblRevokeManagerOrphanedSIDs", "tblRevokeManagerPermissions", "tblRevokeManagerAceTypes", "tblRevokeManageroptions", "tblManagerReplaceSelectedEntries", "tblManagerReplaceAceTypes", "tblManagerReplaceApplyontoOption"}
                 ReportHelpers.ExecuteTaskSQL(objConn, "DELETE FROM " & strPrefix & strTable & "] WHERE [TaskName] = ?", strTaskName)
             Next
             ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, "tblManagerScheduledReports", "[TaskName], [Report Name], [Export], [Export Path], [Export Format], [File Name], [Report Title]", "?, ?, ?, ?, ?, ?, ?"), strTaskName, strReportID, "Y", CurrentPath("Export", True), "CSV", strTaskName, strCategory)
@@ -433,8 +434,15 @@ Partial Friend Class RevokePermissionWizard
             For Each strAceType As String In GetSelectedAceType()
                 ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, "tblRevokeManagerAceTypes", "[TaskName], [Name]", "?, ?"), strTaskName, strAceType)
             Next
-            ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, "tblRevokeManageroptions", "[TaskName], [RevokeAllAccount], [RevokeSelectedAccount], [RevokeAllAccountsoption], [RevokeSelectedAccountsoption], [RevokeAllpermissions], [RevokeSelectedpermissions], [ExactPermissionMode], [RevokeOrphanedAccount]", "?, ?, ?, ?, ?, ?, ?, ?, ?"), strTaskName, _
-                IIf(FolderModeRadioButton.Checked, "Y", "N"), IIf(DailyRadioButton.Checked, "Y", "N"), IIf(OnceRadioButton.Checked, "Y", "N"), IIf(DailyRadioButton.Checked, "Y", "N"), IIf(WeeklyRadioButton.Checked, "Y", "N"), IIf(MonthlyRadioButton.Checked, "Y", "N"), IIf(InheritPermissionsCheckBox.Checked, "Y", "N"), IIf(ScheduleRadioButton.Checked, "Y", "N"))
+            ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, "tblRevokeManageroptions", "[TaskName], [RevokeAllAccount], [RevokeSelectedAccount], [RevokeAllAccountsoption], [RevokeSelectedAccountsoption], [RevokeAllpermissions], [RevokeSelectedpermissions], [ExactPermissionMode], [RevokeOrphanedAccount], [ReplacePermissions]", "?, ?, ?, ?, ?, ?, ?, ?, ?, ?"), strTaskName, _
+                IIf(FolderModeRadioButton.Checked, "Y", "N"), IIf(DailyRadioButton.Checked, "Y", "N"), IIf(OnceRadioButton.Checked, "Y", "N"), IIf(DailyRadioButton.Checked, "Y", "N"), IIf(WeeklyRadioButton.Checked, "Y", "N"), IIf(MonthlyRadioButton.Checked, "Y", "N"), IIf(InheritPermissionsCheckBox.Checked, "Y", "N"), IIf(ScheduleRadioButton.Checked, "Y", "N"), IIf(RevokeMode = 2, "Y", "N"))
+            ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, "tblManagerReplaceApplyontoOption", "[TaskName], [Name], [Mode]", "?, ?, ?"), strTaskName, GetSelectedApplyonto(), IIf(ChkInheritance.Checked, "Y", "N"))
+            If RevokeMode = 2 Then
+                ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, "tblManagerReplaceAceTypes", "[TaskName], [Name]", "?, ?"), strTaskName, If(OptDenyAccess.Checked, OptDenyAccess, OptAllowAccess).Text.Replace("&", ""))
+                For Each objEntry As KeyValuePair(Of List(Of String), List(Of String)) In lstOfEntries
+                    ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, "tblManagerReplaceSelectedEntries", "[TaskName], [User Name], [Share Path], [Old Permissions]", "?, ?, ?, ?"), strTaskName, objEntry.Value(0), objEntry.Key(0), objEntry.Value(1))
+                Next
+            End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "ValidateTaskDetails")
         Finally
@@ -471,21 +479,33 @@ Partial Friend Class RevokePermissionWizard
     End Sub
 
     ''' <summary>
-    ''' The entries chosen for replacement: each selected row of the entries grid (path, account)
-    ''' mapped to its (type, rights).
+    ''' The entries chosen for replacement, as 020 and the scheduled runner read them: each selected
+    ''' row of the entries grid, its path mapped to (account, old permissions); with none selected,
+    ''' those stored under the loaded search's name (strReportName).
     ''' </summary>
     Private Sub InitializeSelectedEntriesForReplacePerm(Optional ByVal strReportName As String = "")
         lstOfEntries = New Dictionary(Of List(Of String), List(Of String))
         For Each objRow As DataGridViewRow In ViewGroups.SelectedRows
             If Not objRow.IsNewRow And objRow.Cells.Count >= 4 Then
-                lstOfEntries.Add(New List(Of String) From {CStr(objRow.Cells(0).Value & ""), CStr(objRow.Cells(1).Value & "")}, New List(Of String) From {CStr(objRow.Cells(2).Value & ""), CStr(objRow.Cells(3).Value & "")})
+                lstOfEntries.Add(New List(Of String) From {CStr(objRow.Cells(0).Value & "")}, New List(Of String) From {CStr(objRow.Cells(1).Value & ""), CStr(objRow.Cells(3).Value & "")})
             End If
         Next
+        If lstOfEntries.Count = 0 And Not ISEmpty(strReportName) Then ReportHelpers.GetSelectedEntriesforReplacePerm(strReportName, lstOfEntries)
     End Sub
 
-    ''' <summary>As InitializeSelectedEntriesForReplacePerm, for a scheduled task being edited.</summary>
+    ''' <summary>
+    ''' As InitializeSelectedEntriesForReplacePerm, for a scheduled task being edited: with none
+    ''' selected, the entries the task holds (in the temporary task store it was opened into).
+    ''' </summary>
     Private Sub InitializeSelectedEntriesForReplacePermForSchedule()
-        InitializeSelectedEntriesForReplacePerm(gTaskSettings.TaskName)
+        InitializeSelectedEntriesForReplacePerm()
+        If lstOfEntries.Count = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                ReportHelpers.LoadSelectedEntriesForReplacePermTaskScheduler(lstOfEntries, gTaskSettings.TaskName, REPORT_ID, Gobj_Manager_DataHandler.DbName("TempScheduleInfo"), "")
+            Else
+                ReportHelpers.LoadSelectedEntriesForReplacePermTaskScheduler(lstOfEntries, gTaskSettings.TaskName, REPORT_ID, Gobj_Manager_DataHandler.SingleSQLDbName("TempScheduleInfo"), Gobj_Manager_DataHandler.GetTableResName("TempScheduleInfo"))
+            End If
+        End If
     End Sub
 
     ''' <summary>The checked permissions of the permission tree become the permissions to revoke.</summary>
@@ -570,8 +590,10 @@ Partial Friend Class RevokePermissionWizard
             .SelectedAceTypeList = GetSelectedAceType()
             ' The replacement's Allow/Deny choice is the ACE option; otherwise the history takes the type from the list.
             .SelectedAceTypes = If(RevokeMode = 2, If(OptDenyAccess.Checked, OptDenyAccess, OptAllowAccess).Text.Replace("&", ""), Nothing)
-            ' Apply onto: the replacement's scope, else the folder, its sub-folders and/or files as checked.
-            .SelectedApplyonto = If(RevokeMode = 2, CboScope.Text, CStr(CboScope.Items(If(ReadOnlyCheckBox.Checked, If(AuditCheckBox.Checked, 1, 2), If(AuditCheckBox.Checked, 3, 0)))))
+            .SelectedApplyonto = GetSelectedApplyonto()
+            ' Replacing: the chosen entries (path; account, old permissions) get the new permissions.
+            .ReplacePermissionsReport = (RevokeMode = 2)
+            If RevokeMode = 2 Then .ReplacePermissionsEntries = lstOfEntries
             .SelectedOptions = New List(Of String) From {If(FolderModeRadioButton.Checked, FolderModeRadioButton, If(AccountModeRadioButton.Checked, AccountModeRadioButton, OptInherit)).Text.Replace("&", "")}
             If AccountModeRadioButton.Checked Then
                 .SelectedOptions.Add(If(OnceRadioButton.Checked, OnceRadioButton, If(ScheduleRadioButton.Checked, ScheduleRadioButton, DailyRadioButton)).Text.Replace("&", ""))
@@ -602,6 +624,11 @@ Partial Friend Class RevokePermissionWizard
             End If
         End If
         Return lstTypes
+    End Function
+
+    ''' <summary>Apply onto: the replacement's scope, else the folder, its sub-folders and/or files as checked.</summary>
+    Private Function GetSelectedApplyonto() As String
+        Return If(RevokeMode = 2, CboScope.Text, CStr(CboScope.Items(If(ReadOnlyCheckBox.Checked, If(AuditCheckBox.Checked, 1, 2), If(AuditCheckBox.Checked, 3, 0)))))
     End Function
 
     ''' <summary>Finish for a search not saved yet: as SaveSearch under the report's name.</summary>

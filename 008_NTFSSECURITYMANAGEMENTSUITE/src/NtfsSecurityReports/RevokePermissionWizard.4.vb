@@ -240,8 +240,8 @@ Partial Friend Class RevokePermissionWizard
                             blnLoadEntries = True
                         End If
 
-                        InitializeSelectedEntriesForReplacePerm(strRptName)
-                    ElseIf (IsblnSchedule = True And gTaskSettings.Mode <> "Create") Then
+                        InitializeSelectedEntriesForReplacePerm(SearchReportName)
+                    ElseIf (blnEditSchedule = True And gTaskSettings.Mode <> "Create") Then
                         If (blnLoadEntries = False) Then
                             Me.ViewGroups.Rows.Clear()
                             For Each c As DataGridViewRow In Me.SourceGrid.Rows
@@ -440,7 +440,7 @@ Partial Friend Class RevokePermissionWizard
                                 FolderDetailsPanel.BringToFront()
                             ElseIf (OptPrimary.Checked = True) Then
                                 CollectReplaceUsers()
-                                InitializeSelectedEntriesForReplacePerm()
+                                InitializeSelectedEntriesForReplacePermForSchedule()
                                 AddAccountButton.Visible = True
                                 TestButton.Visible = True
                                 InitializeUserCredentials()
