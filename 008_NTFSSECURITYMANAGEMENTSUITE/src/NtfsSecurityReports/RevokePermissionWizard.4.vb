@@ -27,7 +27,7 @@ Partial Friend Class RevokePermissionWizard
             ' intFrame is always 255 here, so the Finish handling below is always tested. The
             ' report key only replaces it further down, after that handling has run.
             intFrame = 255
-            strRptName = ReportName
+            strRptName = SearchReportName
             If ((intFrame > 200) And (intFrame < 300)) Then
                 ' A loaded search is checked first, so it is saved over rather than added as a new
                 ' search.
@@ -240,7 +240,7 @@ Partial Friend Class RevokePermissionWizard
                             blnLoadEntries = True
                         End If
 
-                        InitializeSelectedEntriesForReplacePerm(SearchReportName)
+                        InitializeSelectedEntriesForReplacePerm(strRptName)
                     ElseIf (blnEditSchedule = True And gTaskSettings.Mode <> "Create") Then
                         If (blnLoadEntries = False) Then
                             Me.ViewGroups.Rows.Clear()
