@@ -110,4 +110,80 @@ Public Class AuditorCollectorTests
         objConnection.Close()
     End Sub
 
+    ''' <summary>
+    ''' A 004 collector as 015 makes it (logging into the data folder where CheckDb("Reports") made the
+    ''' report database, as the report window does), and the folder a report walks.
+    ''' </summary>
+    Private Function NewReportCollector(ByRef objData As NTFSAuditorManager.DataHandler, ByRef strFolder As String) As NTFSAuditorDataCom.BuiltinReports
+        Dim strDataFolder As String = TestData.NewSuiteDataFolder("collector")
+        ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
+        objData = New NTFSAuditorManager.DataHandler()
+        objData.GStr_Path = strDataFolder & Path.DirectorySeparatorChar
+        objData.CheckDb("Reports")
+        strFolder = Path.Combine(strDataFolder, "hr")
+        Directory.CreateDirectory(strFolder)
+        Return New NTFSAuditorDataCom.BuiltinReports() With {.ErrorLogFileName = objData.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"}
+    End Function
+
+    ''' <summary>
+    ''' What the collector writes for a folder where its ACL read answers (refused here): the folder's
+    ''' row (StoreFolderProperties into its main table), then one access rule (Modify for Everyone,
+    ''' allowed or denied) handed to strRuleStep, objRuleArgs after it. The report window's query
+    ''' (015 Reports.Query of strReportID) reads one row, of that folder: its fields by name.
+    ''' </summary>
+    Private Shared Function WindowRowOfOneRule(ByVal objCollector As NTFSAuditorDataCom.BuiltinReports, ByVal objData As NTFSAuditorManager.DataHandler, ByVal strFolder As String, ByVal strReportID As String, ByVal enAccess As System.Security.AccessControl.AccessControlType, ByVal strRuleStep As String, ByVal ParamArray objRuleArgs() As Object) As Dictionary(Of String, String)
+        Dim enFlags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim objRule As New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier("S-1-1-0"), System.Security.AccessControl.FileSystemRights.Modify, enAccess)
+        GetType(NTFSAuditorDataCom.BuiltinReports).GetMethod("StoreFolderProperties", enFlags).Invoke(objCollector, New Object() {objCollector.MainTable, "SRV", "data", "hr", strFolder, "admin", "", "", False})
+        GetType(NTFSAuditorDataCom.BuiltinReports).GetMethod(strRuleStep, enFlags).Invoke(objCollector, New Object() {objRule}.Concat(objRuleArgs).ToArray())
+
+        objData.GStr_Tab = "Reports-" & strReportID
+        Dim objReports As New NTFSAuditorManager.Reports()
+        objReports.GObj_DataHandler = objData
+        Dim lstRows As New List(Of Dictionary(Of String, String))
+        Dim objConnection As Object = CreateObject("ADODB.Connection")
+        objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objData.DbName("Reports"))
+        Dim objRecords As Object = objConnection.Execute(objReports.Query)
+        Do Until objRecords.EOF
+            lstRows.Add(CType(objRecords.Fields, IEnumerable).Cast(Of Object).ToDictionary(Function(f) CStr(f.Name), Function(f) CStr(f.Value & "")))
+            objRecords.MoveNext()
+        Loop
+        objConnection.Close()
+        Assert.Equal("hr", Assert.Single(lstRows)("Sub-Folders"))
+        Return lstRows(0)
+    End Function
+
+    ''' <summary>
+    ''' DAC report 216: its collector sets its tables (its ACL read is refused here); the row of a Deny
+    ''' Modify rule lands in the 9-column DAC permission table and the report window's query returns it.
+    ''' </summary>
+    <Fact>
+    Public Sub DacReportStoresTheAccessRuleRowTheWindowReads()
+        Dim objData As NTFSAuditorManager.DataHandler = Nothing
+        Dim strFolder As String = Nothing
+        Dim objCollector As NTFSAuditorDataCom.BuiltinReports = NewReportCollector(objData, strFolder)
+        objCollector.GetShareDACpermissionsforfolder({strFolder, Nothing}, {False, Nothing}, {0, Nothing}, "[tblFolders-Users-DACFolderPermissions]", "[tblFolders-User-DACFolderPermissionsSecurity]", False, {"", Nothing}, {False, Nothing}, {False, Nothing}, {False, Nothing}, {False, Nothing})
+
+        Dim dicRow As Dictionary(Of String, String) = WindowRowOfOneRule(objCollector, objData, strFolder, "Report216", System.Security.AccessControl.AccessControlType.Deny, "StoreDACAccessRule", "SRV", "data", "hr", strFolder)
+        Assert.Equal("Modify", dicRow("Security"))
+        Assert.Equal("Deny", dicRow("Access Limited by"))
+    End Sub
+
+    ''' <summary>
+    ''' Specific-users effective permissions (224): its collector sets its tables (its ACL read is
+    ''' refused here); a rule handed to the ACE lister's step lands in the 14-column table's own
+    ''' columns and the report window's query returns it.
+    ''' </summary>
+    <Fact>
+    Public Sub SpecificEffectiveReportStoresTheAccessRuleRowTheWindowReads()
+        Dim objData As NTFSAuditorManager.DataHandler = Nothing
+        Dim strFolder As String = Nothing
+        Dim objCollector As NTFSAuditorDataCom.BuiltinReports = NewReportCollector(objData, strFolder)
+        objCollector.ReportId = "Report224"
+        ' Run off this thread, as the file collector's test does: its awaits need no message loop.
+        Task.Run(Function() objCollector.GetShareFolderPermissions({strFolder, Nothing}, {False, Nothing}, {False, Nothing}, "[tblFolders-Specific-EffectivePermissions]", "[tblFolders-Specific-EffectivePermissionsSecurity]", False, {"", Nothing})).Wait()
+
+        Assert.Contains("Modify", WindowRowOfOneRule(objCollector, objData, strFolder, "Report224", System.Security.AccessControl.AccessControlType.Allow, "ProcessUserAndGroupsFromAceList", "data", "data", "hr", strFolder, "SRV", "admin", "")("Effective Permissions"))
+    End Sub
+
 End Class

@@ -59,6 +59,11 @@ Partial Public Class BuiltinReports
         Dim strInvalidPaths As String = ""
 
         Try
+            ' The folder step's writers read the tables and the database from these, as the other
+            ' reports' collectors set them.
+            MainTable = strTableName1
+            MtFKiZ = strTableName2
+            DatabaseName = "NTFSSABR.ark"
             Dim strCompletedMessage As String = "Successfully completed effective permissions for Share folders."
             Dim strSuffix As String = ""
             Dim intProcessed As Integer = 0

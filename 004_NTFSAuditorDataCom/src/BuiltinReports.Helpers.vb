@@ -227,9 +227,13 @@ Partial Public Class BuiltinReports
     ''' One permission row of the folder and file permission reports, in the table's 16 columns (as
     ''' StoreBasicFolderSecuritySQL names them): host, share, folder, path as shown, account,
     ''' rights, inherited, applies-to, access type, SID, account type, memberships, the three
-    ''' detail columns (members, member type, sub-group members) and the full path.
+    ''' detail columns (members, member type, sub-group members) and the full path. The effective
+    ''' permission reports 214 and 224, whose folders the same ACE lister walks, keep the row in
+    ''' their tables' own columns (StoreFolderSecurity, as their group member rows): account, rights,
+    ''' access type, the three detail columns and the account type.
     ''' </summary>
     Private Function WriteReportData(ByVal strTableName As String, ByVal strHostName As String, ByVal strShareName As String, ByVal strFolderName As String, ByVal strFolderPath As String, ByVal strAccountName As String, ByVal strRights As String, ByVal strInherited As String, ByVal strApplyTo As String, ByVal strAccountType As String, ByVal strAccessType As String, ByVal strSid As String, ByVal strMembership As String, ByVal strDetail1 As String, ByVal strDetail2 As String, ByVal strDetail3 As String, ByVal blnFullPath As Boolean, ByVal strExtraInfo As String) As Boolean
+        If ReportId = "Report214" Or ReportId = "Report224" Then Return StoreFolderSecurity(strTableName, strHostName, strShareName, strFolderName, strFolderPath, strAccountName, strRights, strInherited, strApplyTo, strAccessType, strDetail1, strDetail2, strDetail3, blnFullPath, String.Empty, strAccountType)
         Return InsertReportRow(strTableName, blnFullPath, strHostName, strShareName, strFolderName, strFolderPath, strAccountName, strRights, strInherited, strApplyTo, strAccessType, strSid, strAccountType, strMembership, strDetail1, strDetail2, strDetail3, strFolderPath)
     End Function
 
@@ -645,8 +649,8 @@ Partial Public Class BuiltinReports
 
     ''' <summary>
     ''' The DAC report rows of one folder: its row in the main table (owner) and one row per access
-    ''' rule (account, rights, inherited, applies to, access type) in the permission table. With
-    ''' blnHideIdentical a folder that only carries its parent's rules gets no rule rows.
+    ''' rule (StoreDACAccessRule) in the permission table. With blnHideIdentical a folder that only
+    ''' carries its parent's rules gets no rule rows.
     ''' </summary>
     Private Sub GetACLofDACFolder(ByVal strComputer As String, ByVal strFolderPath As String, ByVal blnHideIdentical As Boolean, ByVal strDomainName As String)
         Dim strOwner As String = String.Empty
@@ -658,21 +662,28 @@ Partial Public Class BuiltinReports
             If Not StoreFolderProperties(MainTable, strComputer, strShareName, strFolderName, strFolderPath, strOwner, String.Empty, String.Empty, False) Then Exit Sub
             If blnHideIdentical AndAlso AllowOnlyNonsecurityAudit(strFolderPath) Then Exit Sub
             For Each objRule As System.Security.AccessControl.FileSystemAccessRule In objSecurity.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
-                Dim strAccount As String = objRule.IdentityReference.Value
-                Dim strAccountType As String = String.Empty
-                Dim strApplyTo As String = String.Empty
-                Dim blnSpecial As Boolean
-                Dim strSpecial As String = String.Empty
-                TranslateAccountSid(CType(objRule.IdentityReference, System.Security.Principal.SecurityIdentifier), strComputer, strAccount, strAccountType)
-                GetObjectNameToWhichACLApplies(objRule, strApplyTo)
-                Dim strRights As String = InterpretAccessMaskBasicRights(objRule.FileSystemRights, blnSpecial, strSpecial)
-                If blnSpecial Then strRights = Replace(strSpecial, PERM_SEPERATOR, " " & vbCrLf)
-                WriteReportData(MtFKiZ, strComputer, strShareName, strFolderName, strFolderPath, strAccount, strRights, IIf(objRule.IsInherited, INHERITED, NOTINHERITED), strApplyTo, strAccountType, objRule.AccessControlType.ToString(), objRule.IdentityReference.Value, String.Empty, String.Empty, String.Empty, String.Empty, False, String.Empty)
+                StoreDACAccessRule(objRule, strComputer, strShareName, strFolderName, strFolderPath)
             Next
         Catch ex As Exception
             StoreFolderProperties(MainTable, strComputer, strShareName & " <" & ex.Message & "> ", strFolderName, strFolderPath & " <" & ex.Message & "> ", strOwner, String.Empty, String.Empty, True)
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "GetACLofDACFolder")
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' The DAC permission row of one access rule of a folder, in the permission table's columns
+    ''' (StoreEffectiveDACSecurity): the account, its rights as Security, whether the rule allows or
+    ''' denies as what limits the access, and the account type. No policy is read here.
+    ''' </summary>
+    Private Sub StoreDACAccessRule(ByVal objRule As System.Security.AccessControl.FileSystemAccessRule, ByVal strComputer As String, ByVal strShareName As String, ByVal strFolderName As String, ByVal strFolderPath As String)
+        Dim strAccount As String = objRule.IdentityReference.Value
+        Dim strAccountType As String = String.Empty
+        Dim blnSpecial As Boolean
+        Dim strSpecial As String = String.Empty
+        TranslateAccountSid(CType(objRule.IdentityReference, System.Security.Principal.SecurityIdentifier), strComputer, strAccount, strAccountType)
+        Dim strRights As String = InterpretAccessMaskBasicRights(objRule.FileSystemRights, blnSpecial, strSpecial)
+        If blnSpecial Then strRights = Replace(strSpecial, PERM_SEPERATOR, " " & vbCrLf)
+        StoreEffectiveDACSecurity(MtFKiZ, strComputer, strShareName, strFolderName, strFolderPath, String.Empty, strAccount, strRights, objRule.AccessControlType.ToString(), False, strAccountType)
     End Sub
 
     ''' <summary>The Access effective-permission row with the account's status text as its account type.</summary>
