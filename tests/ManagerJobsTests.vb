@@ -401,6 +401,54 @@ Public Class ManagerJobsTests
         Assert.Contains("replace them with new permissions." & vbCrLf & "Folder\File path:" & vbCrLf & "   " & mShare & vbCrLf & "   " & strShare2 & vbCrLf & "Selected Accounts:" & vbCrLf & "   CORP\alice" & vbCrLf & "   Everyone" & vbCrLf & "Allow permission:" & vbCrLf & "   Modify" & vbCrLf & "Applyonto type: This folder, subfolders and files", ActivityLog())
     End Sub
 
+    <Fact>
+    Public Sub Revoke_SaveAsTemplateStoresTheChoicesSavedTemplatesListsAndShows()
+        ' Selected accounts: CORP\alice's Allow Full Control on the share; on the run step Save As
+        ' Template... under the name asked for, "HR template" (asked again, the name is refused), then
+        ' Run now; then Saved Templates' Details of it.
+        Dim lstMessages As New List(Of String)
+        Dim objRevoke As New Dictionary(Of String, Action(Of Form)) From {
+            {"RevokePermissionWizard", Sub(frmWizard As Form)
+                                           CType(Field(frmWizard, "AccountModeRadioButton"), RadioButton).Checked = True
+                                           Click(frmWizard, "cmdCancel")
+                                           CType(Field(frmWizard, "SourceGrid"), DataGridView).Rows.Add(mShare, "", "")
+                                           Click(frmWizard, "cmdCancel")
+                                           CType(Field(frmWizard, "DailyRadioButton"), RadioButton).Checked = True
+                                           CType(Field(frmWizard, "TargetGrid"), DataGridView).Rows.Add("CORP\alice")
+                                           Click(frmWizard, "cmdCancel")
+                                           CType(Field(frmWizard, "MonthlyRadioButton"), RadioButton).Checked = True
+                                           CType(Field(frmWizard, "CheckableFolderTree"), TreeView).Nodes(0).Checked = True
+                                           CType(Field(frmWizard, "IncludeSubfoldersCheckBox"), CheckBox).Checked = True
+                                           Click(frmWizard, "cmdCancel")
+                                           Click(frmWizard, "CmdRun")
+                                           Click(frmWizard, "CmdRun")
+                                           CType(Field(frmWizard, "OptSecondary"), RadioButton).Checked = True
+                                           NextToFinish(frmWizard, "cmdCancel")
+                                       End Sub},
+            {"MessageBoxForm", Sub(frmBox As Form)
+                                   lstMessages.Add(CStr(Field(frmBox, "msgbox_text")))
+                                   frmBox.DialogResult = DialogResult.OK
+                               End Sub},
+            {"Form", Sub(frmInputBox As Form)
+                         frmInputBox.Controls.OfType(Of TextBox)().Single().Text = "HR template"
+                         frmInputBox.DialogResult = DialogResult.OK
+                     End Sub}}
+        RunTask("RevokePermissions", objRevoke)
+        Dim objDetails As New Dictionary(Of String, Action(Of Form)) From {
+            {"frmPermissionsTemplate", Sub(frmTemplates As Form)
+                                           For Each objItem As ListViewItem In CType(Field(frmTemplates, "lstSavedReports"), ListView).Items.Find("HR template", False)
+                                               objItem.Selected = True
+                                           Next
+                                           Click(frmTemplates, "DetailsButton")
+                                           frmTemplates.Visible = False
+                                       End Sub}}
+        Dim strDetails As String = String.Join("", RunTask("SavedTemplates", objDetails))
+
+        Assert.Contains("Template already exists.", lstMessages)
+        Assert.Contains("Task: HR template" & vbCrLf & "RevokeSharedFoldersList: , " & mShare & ", 0, False, False, Report255, " & vbCrLf & "RevokeAccountsList: , CORP\alice, Report255" & vbCrLf & "RevokeSelectedOrphanedSIDs: " & vbCrLf & "RevokeSelectedPermissions: Full Control" & vbCrLf & "RevokeSelectedAceTypes: Allow" & vbCrLf & "Revokeoptions: N, Y, N, Y, N, Y, N, N, N", strDetails)
+        Assert.Contains("<Revoke permissions>" & vbCrLf & "Template Name: HR template", ActivityLog())
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         DisposeOpenForms(mShell)
     End Sub

@@ -73,9 +73,10 @@ Partial Public Class RunnerTests
     ''' The main program's start on the data folder (its task databases and My.Forms), the Revoke
     ''' wizard's steps up to Run later, then Run later as task "Revoke HR" (run as CORP\admin, under a
     ''' Task Scheduler of the test's own: no task of the name exists, registering succeeds) and the
-    ''' task's run by NTFSManagerSchedule.exe. Returns the run's export folder.
+    ''' task's run by NTFSManagerSchedule.exe. Returns the run's export folder. With strTemplate, the
+    ''' wizard is the one Saved Templates' Edit opens on that template.
     ''' </summary>
-    Private Function RunRevokeTaskStoredWithRunLater(ByVal strHome As String, ByVal strData As String, ByVal objSteps As Action(Of Form)) As String
+    Private Function RunRevokeTaskStoredWithRunLater(ByVal strHome As String, ByVal strData As String, ByVal objSteps As Action(Of Form), Optional ByVal strTemplate As String = Nothing) As String
         Dim objShell As Assembly = Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NTFS Security Management Suite.exe"))
         Dim objStartup As Type = objShell.GetType("NtfsSecurityReports.StartupModule")
         mGlob.CommonApplicationPath = Nothing
@@ -106,9 +107,14 @@ Partial Public Class RunnerTests
                                 CType(ManagerJobsTests.Field(frmPassword, "txtPassword"), TextBox).Text = "secret"
                                 CType(ManagerJobsTests.Field(frmPassword, "txtConfirm"), TextBox).Text = "secret"
                                 ManagerJobsTests.Click(frmPassword, "cmdOK")
-                            End Sub}}
+                            End Sub},
+            {"frmPermissionsTemplate", Sub(frmTemplates As Form)
+                                           CType(ManagerJobsTests.Field(frmTemplates, "lstSavedReports"), ListView).Items(strTemplate).Selected = True
+                                           ManagerJobsTests.Click(frmTemplates, "EditButton")
+                                           frmTemplates.Visible = False
+                                       End Sub}}
         Try
-            ManagerJobsTests.RunTask("RevokePermissions", objRevoke)
+            ManagerJobsTests.RunTask(If(strTemplate Is Nothing, "RevokePermissions", "SavedTemplates"), objRevoke)
         Finally
             Environment.SetEnvironmentVariable("PATH", strPath)
             DisposeOpenForms(objShell)
@@ -183,6 +189,41 @@ Partial Public Class RunnerTests
         Assert.Contains("Applyonto type: This folder, subfolders and files", File.ReadAllText(Path.Combine(strRun, "TaskStatus.txt")))
         ' The CSV writes the commas inside a value as spaces.
         Assert.Contains("""Allow"",""This folder  subfolders and files""", File.ReadAllText(Path.Combine(strRun, "Revoke HR.CSV")))
+    End Sub
+
+    <Fact>
+    Public Sub ManagerScheduler_RunsTheReplaceTaskStoredFromTheWizardOfASavedTemplate()
+        Dim strHome As String = Nothing
+        Dim strData As String = NewDataFolder(strHome)
+        Dim strHR As String = Directory.CreateDirectory(Path.Combine(strHome, "Shares", "HR")).FullName
+        Dim strSales As String = Directory.CreateDirectory(Path.Combine(strHome, "Shares", "Sales")).FullName
+        ' A saved Revoke template and the entries stored under its name (CORP\alice's Read on one
+        ' folder, Everyone's on the other).
+        Dim objTemplates As New NTFSAuditorManager.DataHandler
+        objTemplates.GStr_Path = strData & Path.DirectorySeparatorChar
+        objTemplates.CheckDb("Permission Manager")
+        Execute(objTemplates.DbName("Permission Manager"),
+                "Insert into [tblRevokeSearchReports] ([TaskName], [Description]) values ('HR entries', 'HR')",
+                "Insert into [tblReplaceSelectedEntries] ([TaskName], [User Name], [Share Path], [Old Permissions]) values ('HR entries', 'CORP\alice', '" & strHR & "', 'Read')",
+                "Insert into [tblReplaceSelectedEntries] ([TaskName], [User Name], [Share Path], [Old Permissions]) values ('HR entries', 'Everyone', '" & strSales & "', 'Read')")
+
+        ' Saved Templates, Edit: the third option on both folders, Allow Modify, Run later.
+        Dim strRun As String = RunRevokeTaskStoredWithRunLater(strHome, strData,
+            Sub(frmWizard As Form)
+                CType(ManagerJobsTests.Field(frmWizard, "OptInherit"), RadioButton).Checked = True
+                ManagerJobsTests.Click(frmWizard, "cmdCancel")
+                CType(ManagerJobsTests.Field(frmWizard, "SourceGrid"), DataGridView).Rows.Add(strHR, "", "")
+                CType(ManagerJobsTests.Field(frmWizard, "SourceGrid"), DataGridView).Rows.Add(strSales, "", "")
+                ManagerJobsTests.Click(frmWizard, "cmdCancel")
+                ManagerJobsTests.Click(frmWizard, "cmdCancel")
+                CType(ManagerJobsTests.Field(frmWizard, "FolderTree"), TreeView).Nodes(1).Checked = True
+                ' The designer's OptDenyAccess is the "Allow" button.
+                CType(ManagerJobsTests.Field(frmWizard, "OptDenyAccess"), RadioButton).Checked = True
+                ManagerJobsTests.Click(frmWizard, "cmdCancel")
+            End Sub, "HR entries")
+
+        Assert.Contains("Folder/File Path:" & Environment.NewLine & "   " & strHR & Environment.NewLine & "   " & strSales & Environment.NewLine & "Selected Account(s):" & Environment.NewLine & "   CORP\alice" & Environment.NewLine & "   Everyone" & Environment.NewLine & "Allow Permissions:" & Environment.NewLine & "   Modify", File.ReadAllText(Path.Combine(strRun, "TaskStatus.txt")))
+        Assert.Contains("""Old Permission(s): Read --> New Permission(s): Modify"",""Allow""", File.ReadAllText(Path.Combine(strRun, "Revoke HR.CSV")))
     End Sub
 
 End Class

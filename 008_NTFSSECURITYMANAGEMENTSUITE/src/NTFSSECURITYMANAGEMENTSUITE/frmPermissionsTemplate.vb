@@ -746,6 +746,9 @@ lblError:
             DlgRevokePermissionsWizard.ManagerSelectionInfoObject = ManagerSelectionInfoObject
             DlgRevokePermissionsWizard.IsSearchLoaded = True
             DlgRevokePermissionsWizard.SearchReportName = lstrSearchName
+            ' Run later creates a new task, as from the main window.
+            DlgRevokePermissionsWizard.gTaskSettings = New ScheduledTaskInfo2 With {.Mode = "Create", .TaskType = ReportHelpers.PermissionType.PermissionTypeRevoke, .ScheduledPermissionCategory = ReportHelpers.PermissionCategory.PERMISSIONS_REVOKE_PERMISSIONS}
+            ReportHelpers.MoveDataForRevokeTask("Temp", DlgRevokePermissionsWizard.gTaskSettings)
             lDlgResult = DlgRevokePermissionsWizard.ShowDialog()
 
             If lDlgResult <> Windows.Forms.DialogResult.Cancel AndAlso Not ManagerSelectionInfoObject.IsDialogCancelled Then

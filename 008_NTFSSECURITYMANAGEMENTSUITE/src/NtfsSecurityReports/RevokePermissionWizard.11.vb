@@ -31,6 +31,7 @@ Partial Friend Class RevokePermissionWizard
             _permissionManagerInfo.ReportKey = REPORT_ID
             If _searchInfo Is Nothing Then _searchInfo = New SearchInfo
             If OrphanedSID Is Nothing Then OrphanedSID = New List(Of String)
+            If _credentials Is Nothing Then _credentials = New ReportSettings
 
             If SourceGrid.Columns.Count = 0 Then
                 SourceGrid.Columns.Add("SharedFolder", "Shared Folder/File")
@@ -396,7 +397,6 @@ Partial Friend Class RevokePermissionWizard
         Dim strDBName As String = Gobj_Manager_DataHandler.DbName("TempScheduleInfo")
         Dim strResName As String = String.Empty
         Dim strPrefix As String = "["
-        Dim strInsert As String = "INSERT INTO {0}{1}] ({2}) VALUES ({3})"
         gTaskSettings.TaskName = strTaskName
         gTaskSettings.TaskType = ReportHelpers.PermissionType.PermissionTypeRevoke
         gTaskSettings.HasReportRequiringSharesListSelection = (SourceGrid.Rows.Count > 0)
@@ -414,40 +414,53 @@ Partial Friend Class RevokePermissionWizard
             ElseIf Not ReportHelpers.OpenDBConnectionEx(objConn, strDBName) Then
                 Exit Sub
             End If
-            For Each strTable As String In {"tblManagerScheduledReports", "tblRevokeManagerSharedFoldersList", "tblRevokeManagerOrphanedSIDs", "tblRevokeManagerPermissions", "tblRevokeManagerAceTypes", "tblRevokeManageroptions", "tblManagerReplaceSelectedEntries", "tblManagerReplaceAceTypes", "tblManagerReplaceApplyontoOption"}
-                ReportHelpers.ExecuteTaskSQL(objConn, "DELETE FROM " & strPrefix & strTable & "] WHERE [TaskName] = ?", strTaskName)
-            Next
-            ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, "tblManagerScheduledReports", "[TaskName], [Report Name], [Export], [Export Path], [Export Format], [File Name], [Report Title]", "?, ?, ?, ?, ?, ?, ?"), strTaskName, strReportID, "Y", CurrentPath("Export", True), "CSV", strTaskName, strCategory)
-            For Each objRow As DataGridViewRow In SourceGrid.Rows
-                If CStr(objRow.Cells(0).Value & "") = AddSharedFolderLinkText Then Continue For
-                Dim strServer As String = String.Empty
-                mGlob.GetComputerNameFromUncPath(Trim(objRow.Cells(0).Value), strServer)
-                ' The scope flags as Jet's Yes/No values (-1, 0).
-                ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, "tblRevokeManagerSharedFoldersList", "[TaskName], [ReportID], [ServerName], [Folder Path], [Folder Level], [Include subFolders], [Include Files], [DomainName]", "?, ?, ?, ?, ?, ?, ?, ?"), strTaskName, strReportID, strServer, Trim(objRow.Cells(0).Value), Subfolderlevel, CInt(ReadOnlyCheckBox.Checked), CInt(AuditCheckBox.Checked), objRow.Cells(1).Value & "")
-            Next
-            For Each strSID As String In SelectedOrphanedSID
-                ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, "tblRevokeManagerOrphanedSIDs", "[TaskName], [SID]", "?, ?"), strTaskName, strSID)
-            Next
-            For Each strPermission As String In _permissionManagerInfo.ApplyPermissions
-                ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, "tblRevokeManagerPermissions", "[TaskName], [Permissions]", "?, ?"), strTaskName, strPermission)
-            Next
-            For Each strAceType As String In GetSelectedAceType()
-                ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, "tblRevokeManagerAceTypes", "[TaskName], [Name]", "?, ?"), strTaskName, strAceType)
-            Next
-            ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, "tblRevokeManageroptions", "[TaskName], [RevokeAllAccount], [RevokeSelectedAccount], [RevokeAllAccountsoption], [RevokeSelectedAccountsoption], [RevokeAllpermissions], [RevokeSelectedpermissions], [ExactPermissionMode], [RevokeOrphanedAccount], [ReplacePermissions]", "?, ?, ?, ?, ?, ?, ?, ?, ?, ?"), strTaskName, _
-                IIf(FolderModeRadioButton.Checked, "Y", "N"), IIf(DailyRadioButton.Checked, "Y", "N"), IIf(OnceRadioButton.Checked, "Y", "N"), IIf(DailyRadioButton.Checked, "Y", "N"), IIf(WeeklyRadioButton.Checked, "Y", "N"), IIf(MonthlyRadioButton.Checked, "Y", "N"), IIf(InheritPermissionsCheckBox.Checked, "Y", "N"), IIf(ScheduleRadioButton.Checked, "Y", "N"), IIf(RevokeMode = 2, "Y", "N"))
-            ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, "tblManagerReplaceApplyontoOption", "[TaskName], [Name], [Mode]", "?, ?, ?"), strTaskName, GetSelectedApplyonto(), IIf(ChkInheritance.Checked, "Y", "N"))
-            If RevokeMode = 2 Then
-                ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, "tblManagerReplaceAceTypes", "[TaskName], [Name]", "?, ?"), strTaskName, If(OptDenyAccess.Checked, OptDenyAccess, OptAllowAccess).Text.Replace("&", ""))
-                For Each objEntry As KeyValuePair(Of List(Of String), List(Of String)) In lstOfEntries
-                    ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, "tblManagerReplaceSelectedEntries", "[TaskName], [User Name], [Share Path], [Old Permissions]", "?, ?, ?, ?"), strTaskName, objEntry.Value(0), objEntry.Key(0), objEntry.Value(1))
-                Next
-            End If
+            ReportHelpers.ExecuteTaskSQL(objConn, "DELETE FROM " & strPrefix & "tblManagerScheduledReports] WHERE [TaskName] = ?", strTaskName)
+            ReportHelpers.ExecuteTaskSQL(objConn, "INSERT INTO " & strPrefix & "tblManagerScheduledReports] ([TaskName], [Report Name], [Export], [Export Path], [Export Format], [File Name], [Report Title]) VALUES (?, ?, ?, ?, ?, ?, ?)", strTaskName, strReportID, "Y", CurrentPath("Export", True), "CSV", strTaskName, strCategory)
+            SaveRevokeSettings(objConn, strPrefix, strTaskName, strReportID, {"tblRevokeManagerSharedFoldersList", "tblRevokeManagerOrphanedSIDs", "tblRevokeManagerPermissions", "tblRevokeManagerAceTypes", "tblRevokeManageroptions", "tblManagerReplaceApplyontoOption", "tblManagerReplaceAceTypes", "tblManagerReplaceSelectedEntries"}, "[Permissions]")
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "ValidateTaskDetails")
         Finally
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then ReportHelpers.CloseConnection(objConn) Else ReportHelpers.CloseDBConnectionEx(objConn)
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' The wizard's choices under a name (a task's or a template's), the name's rows in strTables
+    ''' replaced: in the order of strTables, the folders with their scope (sub-folders, files), the
+    ''' orphaned SIDs, permissions (column strPermissionColumn), access types, revoke options, Apply
+    ''' onto and, replacing, the new access type and the entries (path; account, old permissions).
+    ''' Tables after these are only cleared.
+    ''' </summary>
+    Private Sub SaveRevokeSettings(ByVal objConn As Object, ByVal strPrefix As String, ByVal strName As String, ByVal strReportID As String, ByVal strTables() As String, ByVal strPermissionColumn As String)
+        Dim strInsert As String = "INSERT INTO {0}{1}] ({2}) VALUES ({3})"
+        For Each strTable As String In strTables
+            ReportHelpers.ExecuteTaskSQL(objConn, "DELETE FROM " & strPrefix & strTable & "] WHERE [TaskName] = ?", strName)
+        Next
+        For Each objRow As DataGridViewRow In SourceGrid.Rows
+            If CStr(objRow.Cells(0).Value & "") = AddSharedFolderLinkText Then Continue For
+            Dim strServer As String = String.Empty
+            mGlob.GetComputerNameFromUncPath(Trim(objRow.Cells(0).Value), strServer)
+            ' The scope flags as Jet's Yes/No values (-1, 0).
+            ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, strTables(0), "[TaskName], [ReportID], [ServerName], [Folder Path], [Folder Level], [Include subFolders], [Include Files], [DomainName]", "?, ?, ?, ?, ?, ?, ?, ?"), strName, strReportID, strServer, Trim(objRow.Cells(0).Value), Subfolderlevel, CInt(ReadOnlyCheckBox.Checked), CInt(AuditCheckBox.Checked), objRow.Cells(1).Value & "")
+        Next
+        For Each strSID As String In SelectedOrphanedSID
+            ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, strTables(1), "[TaskName], [SID]", "?, ?"), strName, strSID)
+        Next
+        For Each strPermission As String In _permissionManagerInfo.ApplyPermissions
+            ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, strTables(2), "[TaskName], " & strPermissionColumn, "?, ?"), strName, strPermission)
+        Next
+        For Each strAceType As String In GetSelectedAceType()
+            ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, strTables(3), "[TaskName], [Name]", "?, ?"), strName, strAceType)
+        Next
+        ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, strTables(4), "[TaskName], [RevokeAllAccount], [RevokeSelectedAccount], [RevokeAllAccountsoption], [RevokeSelectedAccountsoption], [RevokeAllpermissions], [RevokeSelectedpermissions], [ExactPermissionMode], [RevokeOrphanedAccount], [ReplacePermissions]", "?, ?, ?, ?, ?, ?, ?, ?, ?, ?"), strName, _
+            IIf(FolderModeRadioButton.Checked, "Y", "N"), IIf(DailyRadioButton.Checked, "Y", "N"), IIf(OnceRadioButton.Checked, "Y", "N"), IIf(DailyRadioButton.Checked, "Y", "N"), IIf(WeeklyRadioButton.Checked, "Y", "N"), IIf(MonthlyRadioButton.Checked, "Y", "N"), IIf(InheritPermissionsCheckBox.Checked, "Y", "N"), IIf(ScheduleRadioButton.Checked, "Y", "N"), IIf(RevokeMode = 2, "Y", "N"))
+        ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, strTables(5), "[TaskName], [Name], [Mode]", "?, ?, ?"), strName, GetSelectedApplyonto(), IIf(ChkInheritance.Checked, "Y", "N"))
+        If RevokeMode = 2 Then
+            ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, strTables(6), "[TaskName], [Name]", "?, ?"), strName, If(OptDenyAccess.Checked, OptDenyAccess, OptAllowAccess).Text.Replace("&", ""))
+            For Each objEntry As KeyValuePair(Of List(Of String), List(Of String)) In lstOfEntries
+                ReportHelpers.ExecuteTaskSQL(objConn, String.Format(strInsert, strPrefix, strTables(7), "[TaskName], [User Name], [Share Path], [Old Permissions]", "?, ?, ?, ?"), strName, objEntry.Value(0), objEntry.Key(0), objEntry.Value(1))
+            Next
+        End If
     End Sub
 
     ''' <summary>
@@ -494,11 +507,12 @@ Partial Friend Class RevokePermissionWizard
     End Sub
 
     ''' <summary>
-    ''' As InitializeSelectedEntriesForReplacePerm, for a scheduled task being edited: with none
-    ''' selected, the entries the task holds (in the temporary task store it was opened into).
+    ''' As InitializeSelectedEntriesForReplacePerm (a loaded template's by its name), for Run later:
+    ''' with none, the entries of the scheduled task being edited (in the temporary task store it
+    ''' was opened into).
     ''' </summary>
     Private Sub InitializeSelectedEntriesForReplacePermForSchedule()
-        InitializeSelectedEntriesForReplacePerm()
+        InitializeSelectedEntriesForReplacePerm(SearchReportName)
         If lstOfEntries.Count = 0 Then
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.LoadSelectedEntriesForReplacePermTaskScheduler(lstOfEntries, gTaskSettings.TaskName, REPORT_ID, Gobj_Manager_DataHandler.DbName("TempScheduleInfo"), "")
@@ -636,10 +650,47 @@ Partial Friend Class RevokePermissionWizard
         SaveSearch(True, strReportName)
     End Sub
 
-    ''' <summary>A template name is free when no saved search uses it.</summary>
+    ''' <summary>A template name is free when no saved Revoke template (Saved Templates' list) uses it.</summary>
     Private Function IsTemplateNameAvailable(ByVal strName As String) As Boolean
-        Return Not ReportHelpers.LoadManagerSavedSearchReports().ContainsKey(strName)
+        Return Not ReportHelpers.LoadSavedReportsforRevoke(PERMISSION_MANAGER).ContainsKey(strName)
     End Function
+
+    ''' <summary>
+    ''' Save As Template...: the choices are stored under the name asked for in the template tables
+    ''' Saved Templates lists, shows and deletes (tblRevokeSearchReports, the accounts and the
+    ''' tblRevoke settings; replacing, the entries the third option reads by the template's name),
+    ''' and the run is recorded under that name.
+    ''' </summary>
+    Private Sub CmdRun_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CmdRun.Click
+        Dim strName As String = Trim(InputBox("Template name:", mVariables.GStr_MsgCap))
+        If strName = "" Then Exit Sub
+        If Not IsTemplateNameAvailable(strName) Then
+            MessageBox.Show("Template already exists.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
+        End If
+        If RevokeMode = 2 Then CollectSelectedPermissionsForReplace() Else CollectSelectedPermissions()
+        Dim objConn As Object = Nothing
+        Dim strPrefix As String = "["
+        Try
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                objConn = CreateObject("ADODB.Connection")
+                If Not ReportHelpers.OpenConnection(objConn, GObj_DataHandler.DbName(PERMISSION_MANAGER)) Then Exit Sub
+            Else
+                strPrefix = "[PermissionManager"
+                If Not ReportHelpers.OpenDBConnectionEx(objConn, GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER)) Then Exit Sub
+            End If
+            SaveRevokeSettings(objConn, strPrefix, strName, REPORT_ID, {"tblRevokeSharedFoldersList", "tblRevokeSelectedOrphanedSIDs", "tblRevokeSelectedPermissions", "tblRevokeSelectedAceTypes", "tblRevokeoptions", "tblReplaceApplyontoOption", "tblReplaceAceTypes", "tblReplaceSelectedEntries", "tblRevokeAccountsList", "tblRevokeSearchReports"}, "[Name]")
+            ReportHelpers.ExecuteTaskSQL(objConn, "INSERT INTO " & strPrefix & "tblRevokeSearchReports] ([TaskName], [Description]) VALUES (?, ?)", strName, "")
+            For Each objRow As DataGridViewRow In TargetGrid.Rows
+                If Not objRow.IsNewRow Then ReportHelpers.ExecuteTaskSQL(objConn, "INSERT INTO " & strPrefix & "tblRevokeAccountsList] ([TaskName], [ServerName], [Account Name], [ReportID]) VALUES (?, ?, ?, ?)", strName, CStr(objRow.Tag & "").TrimStart("\"c), Trim(objRow.Cells(0).Value & ""), REPORT_ID)
+            Next
+            SearchReportName = strName
+        Catch ex As Exception
+            WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "btnSavetemplate_Click")
+        Finally
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then ReportHelpers.CloseConnection(objConn) Else ReportHelpers.CloseDBConnectionEx(objConn)
+        End Try
+    End Sub
 
 End Class
 End Namespace
