@@ -195,17 +195,22 @@ Public Class ManagerJobsTests
     End Sub
 
     ''' <summary>
-    ''' The copy-account wizard: a folder, Everyone's permissions copied to builtin\users, the template
-    ''' name on its step 3. Finish with a template name saves the template and Close leaves without applying it.
+    ''' The copy-account wizard: a folder, Everyone's permissions copied to builtin\users (or the
+    ''' folders and accounts given), the template name on its step 3. Finish with a template name saves
+    ''' the template and Close leaves without applying it.
     ''' </summary>
-    Private Function ReplaceWizard(ByVal strTemplate As String) As Dictionary(Of String, Action(Of Form))
+    Private Function ReplaceWizard(ByVal strTemplate As String, Optional ByVal arrFolders() As String = Nothing, Optional ByVal strFrom As String = "Everyone", Optional ByVal arrTo() As String = Nothing) As Dictionary(Of String, Action(Of Form))
         Return New Dictionary(Of String, Action(Of Form)) From {
             {"frmReplacePermissionsWizard", Sub(frmWizard As Form)
                                                 Dim objFolders As DataGridView = CType(Field(frmWizard, "PermissionsGrid"), DataGridView)
-                                                objFolders.Rows(objFolders.Rows.Add()).Cells(0).Value = mShare
+                                                For Each strFolder As String In If(arrFolders, {mShare})
+                                                    objFolders.Rows(objFolders.Rows.Add()).Cells(0).Value = strFolder
+                                                Next
                                                 Click(frmWizard, "CancelButton")
-                                                CType(Field(frmWizard, "SearchTextBox"), TextBox).Text = "Everyone"
-                                                CType(Field(frmWizard, "AccountsGrid"), DataGridView).Rows.Add("builtin\users", "Group", "")
+                                                CType(Field(frmWizard, "SearchTextBox"), TextBox).Text = strFrom
+                                                For Each strTo As String In If(arrTo, {"builtin\users"})
+                                                    CType(Field(frmWizard, "AccountsGrid"), DataGridView).Rows.Add(strTo, "Group", "")
+                                                Next
                                                 Click(frmWizard, "CancelButton")
                                                 CType(Field(frmWizard, "TargetTextBox"), TextBox).Text = strTemplate
                                                 Click(frmWizard, "CancelButton")
@@ -447,6 +452,45 @@ Public Class ManagerJobsTests
         Assert.Contains("Template already exists.", lstMessages)
         Assert.Contains("Task: HR template" & vbCrLf & "RevokeSharedFoldersList: , " & mShare & ", 0, False, False, Report255, " & vbCrLf & "RevokeAccountsList: , CORP\alice, Report255" & vbCrLf & "RevokeSelectedOrphanedSIDs: " & vbCrLf & "RevokeSelectedPermissions: Full Control" & vbCrLf & "RevokeSelectedAceTypes: Allow" & vbCrLf & "Revokeoptions: N, Y, N, Y, N, Y, N, N, N", strDetails)
         Assert.Contains("<Revoke permissions>" & vbCrLf & "Template Name: HR template", ActivityLog())
+    End Sub
+
+    <Fact>
+    Public Sub Templates_EditOfACopyAccountTemplateShowsItsChoicesAndFinishStoresAndRunsTheChange()
+        ' "vC copy template" from the ribbon's wizard: two folders, from CORP\alice to CORP\bob and
+        ' Everyone. Saved Templates, Edit: what the wizard shows, then the account to copy from changed
+        ' to CORP\carol, Finish and Yes to running the changes; then Details.
+        Dim strShare2 As String = mShare & "2"
+        RunTask("CopyAccountPermissions", ReplaceWizard("vC copy template", {mShare, strShare2}, "CORP\alice", {"CORP\bob", "Everyone"}))
+        Dim strShown As String = ""
+        Dim lstMessages As New List(Of String)
+        Dim strButton As String = "EditButton"
+        Dim objSteps As New Dictionary(Of String, Action(Of Form)) From {
+            {"frmPermissionsTemplate", Sub(frmTemplates As Form)
+                                           CType(Field(frmTemplates, "lstSavedReports"), ListView).Items("vC copy template").Selected = True
+                                           Click(frmTemplates, strButton)
+                                           frmTemplates.Visible = False
+                                       End Sub},
+            {"frmReplacePermissionsWizard", Sub(frmWizard As Form)
+                                                strShown = AllTexts(CType(Field(frmWizard, "PermissionsGrid"), DataGridView)) & AllTexts(CType(Field(frmWizard, "AccountsGrid"), DataGridView)) & "|From: " & CType(Field(frmWizard, "SearchTextBox"), TextBox).Text
+                                                CType(Field(frmWizard, "SearchTextBox"), TextBox).Text = "CORP\carol"
+                                                NextToFinish(frmWizard, "CancelButton")
+                                            End Sub},
+            {"MessageBoxForm", Sub(frmBox As Form)
+                                   lstMessages.Add(CStr(Field(frmBox, "msgbox_text")))
+                                   frmBox.DialogResult = DialogResult.Yes
+                               End Sub}}
+        RunTask("SavedTemplates", objSteps)
+        strButton = "DetailsButton"
+        Dim strDetails As String = String.Join("", RunTask("SavedTemplates", objSteps))
+        Dim strHistory As String = HistoryTexts("PermissionsHistory")
+
+        Assert.Contains("|" & mShare & "|Remove|" & strShare2 & "|Remove|", strShown)
+        Assert.Contains("|corp\bob|CORP\bob||everyone|Everyone|", strShown)
+        Assert.EndsWith("|From: CORP\alice", strShown)
+        Assert.Contains("Search 'vC copy template' updated successfully. Do you want to run this Changes now?", lstMessages)
+        Assert.Contains("ReplaceUserAccountsList: , CORP\carol, Report255", strDetails)
+        Assert.Contains("|<Copy Account permissions> vC copy template|", strHistory)
+        Assert.Contains("|Copy Permissions From: CORP\carol -> Copy Permissions To: corp\bob, everyone|" & mShare & ", " & strShare2 & "|", strHistory)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

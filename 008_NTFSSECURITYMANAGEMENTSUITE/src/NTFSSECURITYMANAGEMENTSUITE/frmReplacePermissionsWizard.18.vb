@@ -445,6 +445,7 @@ Partial Public Class frmReplacePermissionsWizard
                 lstSelectedUsers = ReportHelpers.GetSelectedUserAccountsForReplace(strReportName)
                 For Each strUserName As String In lstSelectedUsers
                     AccountListView.Items.Add(LCase$(strUserName), strUserName, "")
+                    SearchTextBox.Text = strUserName
                 Next
             End If
 

@@ -114,7 +114,8 @@ Partial Public Class frmReplacePermissionsWizard
                     ' is swallowed, and the loop goes on. Err.Clear first means any check of Err
                     ' afterwards reflects only this lookup.
                     SharedFolderInfoObject = ColList.Item(LCase(strSharepath))
-                    If _isEvaluationMode = False Then
+                    If _isEvaluationMode = False Or grdSharesAdd.Rows.Count < 5 Then
+                        AddFolderRowWithTag(grdSharesAdd, strSharepath, rstSharedfolders.Fields("DomainName").Value & "")
                     ElseIf _isEvaluationMode = True And grdSharesAdd.Rows.Count >= 5 Then
                         If _evaluationLimitShown = False Then
                             _evaluationLimitShown = True

@@ -59,6 +59,9 @@ Partial Public Class frmReplacePermissionsWizard
                     strDcName = ""
                     strAcctSearchStr = ""
 
+                    ' The account to copy from (SearchTextBox) is the one the user accounts list stores.
+                    AccountListView.Items.Clear()
+                    AccountListView.Items.Add(LCase(SearchTextBox.Text.Trim), SearchTextBox.Text.Trim, "")
                     'Save Enumeration data for all users at once
                     If SelectedUserEnumMode.Keys.Count > 0 Then
                         ' The account lists are saved inside this loop. A names-entered or
