@@ -449,6 +449,126 @@ Public Class ManagerJobsTests
         Assert.Contains("<Revoke permissions>" & vbCrLf & "Template Name: HR template", ActivityLog())
     End Sub
 
+    ''' <summary>
+    ''' The Grant wizard from the ribbon: the share and a second folder, CORP\alice and Everyone,
+    ''' Modify (Allow), up to the run step, which actRunStep ends; a template is named "Grant template".
+    ''' </summary>
+    Private Function GrantWizard(ByVal actRunStep As Action(Of Form)) As Dictionary(Of String, Action(Of Form))
+        Return New Dictionary(Of String, Action(Of Form)) From {
+            {"GrantPermissionWizard", Sub(frmWizard As Form)
+                                          CType(Field(frmWizard, "grdFolders"), DataGridView).Rows.Add(mShare)
+                                          CType(Field(frmWizard, "grdFolders"), DataGridView).Rows.Add(mShare & "2")
+                                          Click(frmWizard, "cmdCancel")
+                                          CType(Field(frmWizard, "grdSelectedAccounts"), DataGridView).Rows.Add("CORP\alice", "User")
+                                          CType(Field(frmWizard, "grdSelectedAccounts"), DataGridView).Rows.Add("Everyone", "Group")
+                                          Click(frmWizard, "cmdCancel")
+                                          CType(Field(frmWizard, "FolderTree"), TreeView).Nodes(1).Checked = True
+                                          Click(frmWizard, "cmdCancel")
+                                          Click(frmWizard, "cmdCancel")
+                                          actRunStep(frmWizard)
+                                      End Sub},
+            {"Form", Sub(frmInputBox As Form)
+                         frmInputBox.Controls.OfType(Of TextBox)().Single().Text = "Grant template"
+                         frmInputBox.DialogResult = DialogResult.OK
+                     End Sub}}
+    End Function
+
+    ''' <summary>What the Grant wizard shows as it opens: its grids' rows, ticked permissions, access type.</summary>
+    Private Shared Function GrantWizardShows(ByVal frmWizard As Form) As String
+        Dim lstShown As New List(Of String)
+        For Each strGrid As String In {"grdFolders", "grdSelectedAccounts"}
+            lstShown.AddRange(CType(Field(frmWizard, strGrid), DataGridView).Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Value)))
+        Next
+        lstShown.AddRange(CType(Field(frmWizard, "FolderTree"), TreeView).Nodes.Cast(Of TreeNode).Where(Function(n) n.Checked).Select(Function(n) n.Text))
+        lstShown.Add(If(CType(Field(frmWizard, "InheritRadioButton"), RadioButton).Checked, "Deny", "Allow"))
+        Return String.Join("|", lstShown)
+    End Function
+
+    <Fact>
+    Public Sub Grant_TemplateEditShowsTheTemplateAndFinishStoresTheEditThatYesRuns()
+        RunTask("GrantPermissions", GrantWizard(Sub(frmWizard As Form)
+                                                    Click(frmWizard, "btnSavetemplate")
+                                                    frmWizard.Visible = False
+                                                End Sub))
+        ' Saved Templates, Edit: CORP\alice removed and CORP\bob added, Finish; Yes to running it.
+        ' Then Saved Templates' Details of it.
+        Dim strShown As String = Nothing
+        Dim lstMessages As New List(Of String)
+        Dim objEdit As New Dictionary(Of String, Action(Of Form)) From {
+            {"frmPermissionsTemplate", Sub(frmTemplates As Form)
+                                           CType(Field(frmTemplates, "lstSavedReports"), ListView).Items("Grant template").Selected = True
+                                           Click(frmTemplates, If(strShown Is Nothing, "EditButton", "DetailsButton"))
+                                           frmTemplates.Visible = False
+                                       End Sub},
+            {"GrantPermissionWizard", Sub(frmWizard As Form)
+                                          strShown = GrantWizardShows(frmWizard)
+                                          Click(frmWizard, "cmdCancel")
+                                          Dim objAccounts As DataGridView = CType(Field(frmWizard, "grdSelectedAccounts"), DataGridView)
+                                          For Each objRow As DataGridViewRow In objAccounts.Rows
+                                              objRow.Selected = (CStr(objRow.Cells(0).Value) = "CORP\alice")
+                                          Next
+                                          Click(frmWizard, "MoveDownButton")
+                                          objAccounts.Rows.Add("CORP\bob", "User")
+                                          NextToFinish(frmWizard, "cmdCancel")
+                                      End Sub},
+            {"MessageBoxForm", Sub(frmBox As Form)
+                                   lstMessages.Add(CStr(Field(frmBox, "msgbox_text")))
+                                   frmBox.DialogResult = DialogResult.Yes
+                               End Sub}}
+        RunTask("SavedTemplates", objEdit)
+        Dim strDetails As String = String.Join("", RunTask("SavedTemplates", objEdit))
+        Dim strHistory As String = HistoryTexts("PermissionsHistory")
+
+        Assert.Equal("Click here to add shared folder|" & mShare & "|" & mShare & "2|Click here to add accounts|CORP\alice|Everyone|Modify|Allow", strShown)
+        Assert.Contains("Search 'Grant template' updated successfully. Do you want to run this Changes now?", lstMessages)
+        Assert.Contains("CORP\bob", strDetails)
+        Assert.DoesNotContain("CORP\alice", strDetails)
+        ' The run is logged under the template's name; its history row (which has no template column) holds the edit.
+        Assert.Contains("<Grant permissions>" & vbCrLf & "Template Name: Grant template", ActivityLog())
+        Assert.Contains("|<Grant permissions>|", strHistory)
+        Assert.Contains("|Everyone, CORP\bob|", strHistory)
+    End Sub
+
+    <Fact>
+    Public Sub Grant_TaskEditShowsTheTaskAndFinishKeepsItsName()
+        ' The task databases, as the program's start creates them.
+        Dim objManagerData As Object = mShell.GetType("NtfsSecurityReports.StartupModule").GetField("Gobj_Manager_DataHandler").GetValue(Nothing)
+        objManagerData.GStr_Path = mGlob.GStr_AppPath
+        objManagerData.CheckDb("Schedule")
+        objManagerData.CheckDb("TempScheduleInfo")
+        RunTask("GrantPermissions", GrantWizard(Sub(frmWizard As Form)
+                                                    CType(Field(frmWizard, "rdobtnSchedulelater"), RadioButton).Checked = True
+                                                    CType(Field(frmWizard, "TxtTaskName"), TextBox).Text = "Grant task"
+                                                    NextToFinish(frmWizard, "cmdCancel")
+                                                End Sub))
+        ' Scheduled Tasks' Edit on the task's node (the list itself needs the Task Scheduler), then Finish.
+        Dim strShown As String = Nothing
+        Dim objEdit As New Dictionary(Of String, Action(Of Form)) From {
+            {"frmScheduleTask", Sub(frmTasks As Form)
+                                    Dim objTree As TreeView = CType(Field(frmTasks, "tvwEnterprise"), TreeView)
+                                    objTree.SelectedNode = objTree.Nodes.Add("Grant task", "Grant task")
+                                    Run(frmTasks, "cmdEditServ_Click", frmTasks, EventArgs.Empty)
+                                    frmTasks.Visible = False
+                                End Sub},
+            {"GrantPermissionWizard", Sub(frmWizard As Form)
+                                          strShown = GrantWizardShows(frmWizard) & "|" & CType(Field(frmWizard, "TxtTaskName"), TextBox).Text & "|" & CType(Field(frmWizard, "rdobtnSchedulelater"), RadioButton).Checked
+                                          NextToFinish(frmWizard, "cmdCancel")
+                                      End Sub}}
+        RunTask("ScheduledTasksManager", objEdit)
+
+        Assert.Equal("Click here to add shared folder|" & mShare & "|" & mShare & "2|Click here to add accounts|CORP\alice|Everyone|Modify|Allow|Grant task|True", strShown)
+        Dim objConnection As Object = CreateObject("ADODB.Connection")
+        objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objManagerData.DbName("Schedule"))
+        Dim objTasks As Object = objConnection.Execute("Select [TaskName] from [tblScheduleMain]")
+        Dim lstTasks As New List(Of String)
+        Do Until objTasks.EOF
+            lstTasks.Add(objTasks.Fields(0).Value)
+            objTasks.MoveNext()
+        Loop
+        objConnection.Close()
+        Assert.Equal({"Grant task"}, lstTasks)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         DisposeOpenForms(mShell)
     End Sub

@@ -51,6 +51,9 @@ Partial Friend Class GrantPermissionWizard
             NoInheritRadioButton.Checked = True
             ScopeComboBox.Text = "This folder, subfolders and files"
             WriteRadioButton.Checked = True
+            ' Saved Templates' Edit opens the template, Scheduled Tasks' Edit the task.
+            If IsSearchLoaded Then LoadExistingSearch(SearchReportName)
+            If blnEditSchedule AndAlso gTaskSettings.Mode <> "Create" Then LoadExistingTask(gTaskSettings.TaskName)
             Me.Text = "Grant Permissions Wizard"
             cmdOK.Text = "&Back"
             cmdCancel.Text = "&Next"
@@ -187,15 +190,19 @@ Partial Friend Class GrantPermissionWizard
     ''' <summary>
     ''' Finish: the selection object gets the folders, accounts, permissions, access type, scope and
     ''' the assignment and inheritance rules. Run now: the run is no longer cancelled. Run later: the
-    ''' task is stored for the scheduled runner instead and nothing is applied now.
+    ''' task is stored for the scheduled runner instead and nothing is applied now (an edited task is
+    ''' marked changed for Scheduled Tasks). A template opened by Saved Templates' Edit is stored
+    ''' again under its name.
     ''' </summary>
     Private Sub FinishWizard()
         CollectChoices()
         If rdobtnSchedulelater.Checked Then
             If Not ScheduleGrantTask() Then Exit Sub
+            If blnEditSchedule Then gTaskSettings.IsDirty = True
         Else
             _permissionInfo.IsDialogCancelled = False
         End If
+        If IsSearchLoaded Then SaveGrantTemplate(SearchReportName)
         _isFinished = True
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Close()
@@ -240,13 +247,18 @@ Partial Friend Class GrantPermissionWizard
             Exit Sub
         End If
         CollectChoices()
+        SaveGrantTemplate(strName)
+        SearchReportName = strName
+    End Sub
+
+    ''' <summary>The collected choices stored under a template name in the tblGrant template tables.</summary>
+    Private Sub SaveGrantTemplate(ByVal strName As String)
         Dim strTables() As String = {"SharedFoldersList", "AccountsList", "SelectedPermissions", "SelectedAceTypes", "SelectedApplyontoOption", "SelectedApplyRules"}
         If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             SaveGrantSettings(GObj_DataHandler.DbName(PERMISSION_MANAGER), "", strName, "tblGrantSearchReports", "[Description]", "", "tblGrant", strTables, "[Name]")
         Else
             SaveGrantSettings(GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER), "PermissionManager", strName, "tblGrantSearchReports", "[Description]", "", "tblGrant", strTables, "[Name]")
         End If
-        SearchReportName = strName
     End Sub
 
     ''' <summary>
