@@ -567,9 +567,8 @@ Public Class ManagerJobsTests
         Assert.Contains("Search 'Grant template' updated successfully. Do you want to run this Changes now?", lstMessages)
         Assert.Contains("CORP\bob", strDetails)
         Assert.DoesNotContain("CORP\alice", strDetails)
-        ' The run is logged under the template's name; its history row (which has no template column) holds the edit.
         Assert.Contains("<Grant permissions>" & vbCrLf & "Template Name: Grant template", ActivityLog())
-        Assert.Contains("|<Grant permissions>|", strHistory)
+        Assert.Contains("|<Grant permissions> Grant template|", strHistory)
         Assert.Contains("|Everyone, CORP\bob|", strHistory)
     End Sub
 

@@ -844,7 +844,8 @@ lblError:
                     ' This summary dialog is modal, so AddGrantReport runs only after the user
                     ' closes it.
                     LoadAppliedGrantpermissionsDetail("<Grant permissions Report>", ManagerSelectionInfoObject.SharedFolderList, ManagerSelectionInfoObject.SelectedAccounts, ManagerSelectionInfoObject.ApplyPermissions, ManagerSelectionInfoObject.SelectedAceTypes, ManagerSelectionInfoObject.SelectedApplyonto, ManagerSelectionInfoObject.SearchReportName)
-                    ReportHelpers.AddGrantReport("<Grant permissions>", ManagerSelectionInfoObject.SharedFolderList, ManagerSelectionInfoObject.SelectedAccounts, ManagerSelectionInfoObject.ApplyPermissions, ManagerSelectionInfoObject.SelectedAceTypes, ManagerSelectionInfoObject.SelectedApplyonto, ManagerSelectionInfoObject.SearchReportName, ManagerSelectionInfoObject.SelectedOptions, ManagerSelectionInfoObject.IsErrorFreeStatus, ManagerSelectionInfoObject.ErrorDescription)
+                    ' The history row's task name ends with the template's name (the history view picks the kind by the name's start).
+                    ReportHelpers.AddGrantReport("<Grant permissions> " & lstrSearchName, ManagerSelectionInfoObject.SharedFolderList, ManagerSelectionInfoObject.SelectedAccounts, ManagerSelectionInfoObject.ApplyPermissions, ManagerSelectionInfoObject.SelectedAceTypes, ManagerSelectionInfoObject.SelectedApplyonto, ManagerSelectionInfoObject.SearchReportName, ManagerSelectionInfoObject.SelectedOptions, ManagerSelectionInfoObject.IsErrorFreeStatus, ManagerSelectionInfoObject.ErrorDescription)
                     lprojectObj = Nothing
                 End If
                 ManagerSelectionInfoObject = Nothing
