@@ -449,6 +449,153 @@ Public Class ManagerJobsTests
         Assert.Contains("<Revoke permissions>" & vbCrLf & "Template Name: HR template", ActivityLog())
     End Sub
 
+    ''' <summary>
+    ''' The Revoke wizard's steps: selected accounts' Allow Modify on the share and strShare2 and
+    ''' their sub-folders, up to the run step.
+    ''' </summary>
+    Private Sub RevokeModifyOfSelectedAccounts(ByVal frmWizard As Form, ByVal strShare2 As String, ByVal ParamArray strAccounts() As String)
+        CType(Field(frmWizard, "AccountModeRadioButton"), RadioButton).Checked = True
+        Click(frmWizard, "cmdCancel")
+        CType(Field(frmWizard, "SourceGrid"), DataGridView).Rows.Add(mShare, "", "")
+        CType(Field(frmWizard, "SourceGrid"), DataGridView).Rows.Add(strShare2, "", "")
+        CType(Field(frmWizard, "ReadOnlyCheckBox"), CheckBox).Checked = True
+        Click(frmWizard, "cmdCancel")
+        CType(Field(frmWizard, "DailyRadioButton"), RadioButton).Checked = True
+        For Each strAccount As String In strAccounts
+            CType(Field(frmWizard, "TargetGrid"), DataGridView).Rows.Add(strAccount)
+        Next
+        Click(frmWizard, "cmdCancel")
+        CType(Field(frmWizard, "MonthlyRadioButton"), RadioButton).Checked = True
+        CType(Field(frmWizard, "CheckableFolderTree"), TreeView).Nodes(1).Checked = True
+        CType(Field(frmWizard, "IncludeSubfoldersCheckBox"), CheckBox).Checked = True
+        Click(frmWizard, "cmdCancel")
+    End Sub
+
+    ''' <summary>What a Revoke wizard shows: its grids, ticked permissions and chosen options.</summary>
+    Private Shared Function RevokeWizardShows(ByVal frmWizard As Form) As String
+        Dim strOptions() As String = {"AccountModeRadioButton", "ReadOnlyCheckBox", "DailyRadioButton", "MonthlyRadioButton", "IncludeSubfoldersCheckBox", "AllowInheritCheckBox", "OptPrimary"}
+        Return AllTexts(CType(Field(frmWizard, "SourceGrid"), Control)) & AllTexts(CType(Field(frmWizard, "TargetGrid"), Control)) &
+            " ticked: " & String.Join(", ", CType(Field(frmWizard, "CheckableFolderTree"), TreeView).Nodes.Cast(Of TreeNode).Where(Function(n) n.Checked).Select(Function(n) n.Text)) &
+            " options: " & String.Join(", ", strOptions.Where(Function(n) Field(frmWizard, n).Checked))
+    End Function
+
+    <Fact>
+    Public Sub Revoke_SavedTemplatesEditShowsTheTemplateAndFinishStoresTheEditOverIt()
+        Dim strShare2 As String = Directory.CreateDirectory(mShare & "2").FullName
+        ' The template, saved from the ribbon's wizard: CORP\alice's and Everyone's Allow Modify.
+        RunTask("RevokePermissions", New Dictionary(Of String, Action(Of Form)) From {
+            {"RevokePermissionWizard", Sub(frmWizard As Form)
+                                           RevokeModifyOfSelectedAccounts(frmWizard, strShare2, "CORP\alice", "Everyone")
+                                           Click(frmWizard, "CmdRun")
+                                           frmWizard.Visible = False
+                                       End Sub},
+            {"Form", Sub(frmInputBox As Form)
+                         frmInputBox.Controls.OfType(Of TextBox)().Single().Text = "HR template"
+                         frmInputBox.DialogResult = DialogResult.OK
+                     End Sub}})
+        ' Saved Templates, Edit: Everyone becomes CORP\bob, Run now, Finish; Yes to running the changes.
+        Dim strShown As String = Nothing
+        Dim lstMessages As New List(Of String)
+        Dim objEdit As New Dictionary(Of String, Action(Of Form)) From {
+            {"frmPermissionsTemplate", Sub(frmTemplates As Form)
+                                           CType(Field(frmTemplates, "lstSavedReports"), ListView).Items("HR template").Selected = True
+                                           Click(frmTemplates, "EditButton")
+                                           frmTemplates.Visible = False
+                                       End Sub},
+            {"RevokePermissionWizard", Sub(frmWizard As Form)
+                                           strShown = RevokeWizardShows(frmWizard)
+                                           For Each objRow As DataGridViewRow In CType(Field(frmWizard, "TargetGrid"), DataGridView).Rows.Cast(Of DataGridViewRow).Where(Function(r) CStr(r.Cells(0).Value) = "Everyone")
+                                               objRow.Cells(0).Value = "CORP\bob"
+                                           Next
+                                           CType(Field(frmWizard, "OptSecondary"), RadioButton).Checked = True
+                                           NextToFinish(frmWizard, "cmdCancel")
+                                       End Sub},
+            {"MessageBoxForm", Sub(frmBox As Form)
+                                   lstMessages.Add(CStr(Field(frmBox, "msgbox_text")))
+                                   frmBox.DialogResult = DialogResult.Yes
+                               End Sub}}
+        RunTask("SavedTemplates", objEdit)
+        Dim strDetails As String = String.Join("", RunTask("SavedTemplates", New Dictionary(Of String, Action(Of Form)) From {
+            {"frmPermissionsTemplate", Sub(frmTemplates As Form)
+                                           CType(Field(frmTemplates, "lstSavedReports"), ListView).Items("HR template").Selected = True
+                                           Click(frmTemplates, "DetailsButton")
+                                           frmTemplates.Visible = False
+                                       End Sub}}))
+        Dim strHistory As String = HistoryTexts("PermissionsHistory")
+
+        Assert.Contains("|" & mShare & "|" & mShare & "|Remove|" & strShare2 & "|" & strShare2 & "|Remove|", strShown)
+        Assert.Contains("|CORP\alice||Remove|Everyone||Remove|", strShown)
+        Assert.EndsWith(" ticked: Modify options: AccountModeRadioButton, ReadOnlyCheckBox, DailyRadioButton, MonthlyRadioButton, IncludeSubfoldersCheckBox", strShown)
+        Assert.Contains("Search 'HR template' updated successfully. Do you want to run this Changes now?", lstMessages)
+        Assert.Contains("RevokeAccountsList: , CORP\alice, Report255, , CORP\bob, Report255", strDetails)
+        Assert.Contains("|<Revoke permissions> HR template|", strHistory)
+    End Sub
+
+    <Fact>
+    Public Sub Revoke_ScheduledTasksEditShowsTheTaskAndSavingKeepsItsName()
+        Dim strShare2 As String = Directory.CreateDirectory(mShare & "2").FullName
+        ' The task stores, as the program's start makes them.
+        Dim objStartup As Type = mShell.GetType("NtfsSecurityReports.StartupModule")
+        objStartup.GetField("Gobj_Manager_DataHandler").GetValue(Nothing).CheckDb("Filter")
+        objStartup.GetField("GObj_DataHandler").GetValue(Nothing).CheckDb("TempScheduleInfo")
+        ' A Task Scheduler of the test's own: registering succeeds, no task of the name exists yet.
+        Dim strBin As String = Directory.CreateDirectory(Path.Combine(mDataFolder, "bin")).FullName
+        File.WriteAllText(Path.Combine(strBin, "schtasks.exe"), "#!/bin/sh" & vbLf & "[ ""$1"" != /Query ]" & vbLf)
+        Process.Start("chmod", "+x """ & Path.Combine(strBin, "schtasks.exe") & """").WaitForExit()
+        Dim strPath As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", strBin & Path.PathSeparator & strPath)
+        ' Task "Revoke HR", stored with Run later: CORP\alice's Allow Modify. Then Scheduled Tasks: the
+        ' task's node, Edit: its steps up to the run step, where CORP\alice becomes CORP\bob, Finish;
+        ' then the task's node shows what is stored under its name.
+        Dim strShown As String = Nothing
+        Dim strSummary As String = Nothing
+        Dim objSteps As New Dictionary(Of String, Action(Of Form)) From {
+            {"RevokePermissionWizard", Sub(frmWizard As Form)
+                                           If Field(frmWizard, "blnEditSchedule") Then
+                                               For intStep As Integer = 1 To 4
+                                                   Click(frmWizard, "cmdCancel")
+                                               Next
+                                               strShown = RevokeWizardShows(frmWizard) & " task: " & CType(Field(frmWizard, "TxtTaskName"), TextBox).Text
+                                               CType(Field(frmWizard, "TargetGrid"), DataGridView).Rows(0).Cells(0).Value = "CORP\bob"
+                                           Else
+                                               RevokeModifyOfSelectedAccounts(frmWizard, strShare2, "CORP\alice")
+                                               CType(Field(frmWizard, "OptPrimary"), RadioButton).Checked = True
+                                               CType(Field(frmWizard, "TxtTaskName"), TextBox).Text = "Revoke HR"
+                                           End If
+                                           CType(Field(frmWizard, "txtRunas"), TextBox).Text = "CORP\admin"
+                                           NextToFinish(frmWizard, "cmdCancel")
+                                       End Sub},
+            {"frmPassword", Sub(frmPassword As Form)
+                                CType(Field(frmPassword, "txtUser"), TextBox).Text = "CORP\admin"
+                                CType(Field(frmPassword, "txtPassword"), TextBox).Text = "secret"
+                                CType(Field(frmPassword, "txtConfirm"), TextBox).Text = "secret"
+                                Click(frmPassword, "cmdOK")
+                            End Sub},
+            {"frmScheduleTask", Sub(frmTasks As Form)
+                                    Dim objTree As TreeView = CType(Field(frmTasks, "tvwEnterprise"), TreeView)
+                                    Dim objTask As TreeNode = objTree.Nodes.Add("", "Scheduled Tasks").Nodes.Add("Revoke HR", "Revoke HR")
+                                    objTree.SelectedNode = objTask
+                                    Run(frmTasks, "cmdEditServ_Click", frmTasks, EventArgs.Empty)
+                                    Run(frmTasks, "tvwEnterprise_NodeMouseClick", objTree, New TreeNodeMouseClickEventArgs(objTask, MouseButtons.Left, 1, 0, 0))
+                                    strSummary = CType(Field(frmTasks, "SummaryTextBox"), Control).Text
+                                    frmTasks.Visible = False
+                                End Sub}}
+        Dim strSaved As String
+        Try
+            RunTask("RevokePermissions", objSteps)
+            strSaved = String.Join(vbLf, RunTask("ScheduledTasksManager", objSteps))
+        Finally
+            Environment.SetEnvironmentVariable("PATH", strPath)
+        End Try
+
+        Assert.Contains("|" & mShare & "|" & mShare & "|Remove|" & strShare2 & "|" & strShare2 & "|Remove|", strShown)
+        Assert.Contains("|CORP\alice||Remove|", strShown)
+        Assert.EndsWith(" ticked: Modify options: AccountModeRadioButton, ReadOnlyCheckBox, DailyRadioButton, MonthlyRadioButton, IncludeSubfoldersCheckBox, OptPrimary task: Revoke HR", strShown)
+        Assert.Contains("'Revoke HR' has been updated.", strSaved)
+        Assert.Contains("Task Name: Revoke HR", strSummary)
+        Assert.Contains("Selected Security Principals:" & vbCrLf & " 1.CORP\bob" & vbCrLf & vbCrLf, strSummary)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         DisposeOpenForms(mShell)
     End Sub

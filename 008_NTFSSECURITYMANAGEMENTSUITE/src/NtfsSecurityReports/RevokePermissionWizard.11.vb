@@ -47,6 +47,11 @@ Partial Friend Class RevokePermissionWizard
                 TargetGrid.Columns.Add("Remove", "")
             End If
             ReportHelpers.LoadSavedProfiles(FolderLevelComboBox)
+            If IsSearchLoaded Then
+                LoadExistingSearch(SearchReportName)
+            ElseIf blnEditSchedule Then
+                LoadExistingTask()
+            End If
 
             Me.Text = "Revoke Permissions Wizard"
             TempReportName = Microsoft.VisualBasic.Compatibility.VB6.Support.Format(Today, "yyyy-mm-dd") & " " & Replace(CStr(TimeOfDay), ":", ".")
@@ -60,6 +65,118 @@ Partial Friend Class RevokePermissionWizard
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "frmRevokePermissionWizard_Load")
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Saved Templates' Edit: the template's choices (folders with their scope and levels, accounts,
+    ''' orphaned SIDs, permissions, access types, revoke options; replacing, the new access type and
+    ''' Apply onto) fill the steps the user fills. Its description is kept for saving it again.
+    ''' </summary>
+    Private Sub LoadExistingSearch(ByVal strReportName As String)
+        Dim blnOptions(8) As Boolean
+        Dim blnSubFolders, blnFiles, blnApplyMode As Boolean
+        Dim strUserProfile As String = "", strShareProfile As String = "", strAceType As String = "", strApplyonto As String = ""
+        Dim lstFolders As New List(Of String), lstPermissions As New List(Of String), lstAceTypes As New List(Of String)
+        Try
+            ReportHelpers.GetReportDetailsforRevoke(strReportName, False, strUserProfile, strShareProfile, ReportDescription)
+            ReportHelpers.GetSavedSearchShareFolderListforRevoke(strReportName, lstFolders, blnSubFolders, blnFiles)
+            ReportHelpers.GetSelectedRevokeLevels(strReportName, ApplyUptoNlevel, ApplyonNlevel, ApplyafterNlevel, ApplyLeafNodes, Subfolderlevel, RevokeSuffix)
+            For Each strAccount As String In ReportHelpers.GetSelectedAccountsForRevoke(strReportName)
+                AddAccountRow(TargetGrid, strAccount, "", "")
+            Next
+            ReportHelpers.GetSelectedOrphanedSIDsforRevoke(strReportName, SelectedOrphanedSID)
+            ReportHelpers.GetSelectedPermissionsforRevoke(strReportName, lstPermissions)
+            ReportHelpers.GetSelectedAceListforRevoke(strReportName, lstAceTypes)
+            ReportHelpers.GetSelectedRevokeOptions(strReportName, blnOptions(0), blnOptions(1), blnOptions(2), blnOptions(3), blnOptions(4), blnOptions(5), blnOptions(6), blnOptions(7), blnOptions(8))
+            ReportHelpers.GetSelectedAceListforReplacePerm(strReportName, strAceType)
+            ReportHelpers.GetSelectedApplyontooptionforReplacePerm(strReportName, strApplyonto, blnApplyMode)
+            ShowRevokeSettings(lstFolders, blnSubFolders, blnFiles, lstPermissions, lstAceTypes, blnOptions, strAceType, strApplyonto, blnApplyMode)
+        Catch ex As Exception
+            WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "LoadExistingSearch")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Scheduled Tasks' Edit: the task's choices, staged in the temporary task store (its folders
+    ''' read from the task store), fill the same steps, Run later is chosen and the run-later step
+    ''' keeps the task's name, so saving writes the task under it.
+    ''' </summary>
+    Private Sub LoadExistingTask()
+        Dim strTaskName As String = gTaskSettings.TaskName
+        Dim strDBName As String = Gobj_Manager_DataHandler.DbName("TempScheduleInfo")
+        Dim strResName As String = String.Empty
+        Dim blnOptions(8) As Boolean
+        Dim blnSubFolders, blnFiles, blnApplyMode As Boolean
+        Dim strAceType As String = "", strApplyonto As String = ""
+        Dim lstFolders As New List(Of String), lstPermissions As New List(Of String), lstAceTypes As New List(Of String)
+        Try
+            If ADConnectionManager.BackEndDatabase <> mGlob.backendDatabase.MSAccess Then
+                strDBName = Gobj_Manager_DataHandler.SingleSQLDbName("TempScheduleInfo")
+                strResName = Gobj_Manager_DataHandler.GetTableResName("TempScheduleInfo")
+            End If
+            ReportHelpers.GetManagerRevokeShareFolderListSchedule(New TreeNode With {.Name = strTaskName}, lstFolders, blnSubFolders, blnFiles)
+            ReportHelpers.LoadRevokeFolderLevelsForTaskScheduler(ApplyUptoNlevel, ApplyonNlevel, ApplyafterNlevel, ApplyLeafNodes, Subfolderlevel, RevokeSuffix, strTaskName, REPORT_ID, strDBName, strResName)
+            ReportHelpers.LoadRevokeFolderSearchForTaskScheduler(_permissionManagerInfo.SearchStartStringList, _permissionManagerInfo.SearchEndStringList, strTaskName, REPORT_ID, strDBName, strResName)
+            ReportHelpers.LoadAccountsListForRevokeTaskSchedulerBR(TargetGrid, strTaskName, REPORT_ID, strDBName, strResName)
+            ReportHelpers.LoadOrphanedAccountsForRevokeTaskScheduler(SelectedOrphanedSID, strTaskName, REPORT_ID, strDBName, strResName)
+            ReportHelpers.LoadPermissionsforRevokeTaskScheduler(lstPermissions, strTaskName, REPORT_ID, strDBName, strResName)
+            ReportHelpers.LoadAceTypeListForRevokeTaskScheduler(lstAceTypes, strTaskName, REPORT_ID, strDBName, strResName)
+            ReportHelpers.LoadSelectedRevokeOptionsForTaskScheduler(blnOptions(1), blnOptions(0), blnOptions(2), blnOptions(3), blnOptions(4), blnOptions(5), blnOptions(6), blnOptions(7), strTaskName, REPORT_ID, strDBName, strResName, blnOptions(8))
+            ReportHelpers.LoadAceTypeListForReplacePermTaskScheduler(strAceType, strTaskName, REPORT_ID, strDBName, strResName)
+            ReportHelpers.LoadApplyOntoForReplacePermTaskScheduler(strApplyonto, blnApplyMode, strTaskName, REPORT_ID, strDBName, strResName)
+            ShowRevokeSettings(lstFolders, blnSubFolders, blnFiles, lstPermissions, lstAceTypes, blnOptions, strAceType, strApplyonto, blnApplyMode)
+            OptPrimary.Checked = True
+            TxtTaskName.Text = strTaskName
+        Catch ex As Exception
+            WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "LoadExistingTask")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Stored choices shown in the steps. blnOptions are the revoke options in the order
+    ''' GetSelectedRevokeOptions reads them: all accounts (first option), selected accounts, all
+    ''' accounts with explicit permissions, selected accounts, all permissions, selected
+    ''' permissions, exact match, orphaned SIDs, replace (third option). The folders are added as
+    ''' the share picker adds them (up to the evaluation limit); the permissions are ticked in the
+    ''' tree the mode uses.
+    ''' </summary>
+    Private Sub ShowRevokeSettings(ByVal lstFolders As List(Of String), ByVal blnSubFolders As Boolean, ByVal blnFiles As Boolean, ByVal lstPermissions As List(Of String), ByVal lstAceTypes As List(Of String), ByVal blnOptions() As Boolean, ByVal strReplaceAceType As String, ByVal strApplyonto As String, ByVal blnApplyMode As Boolean)
+        Dim blnLimitReached As Boolean
+        FolderModeRadioButton.Checked = blnOptions(0)
+        AccountModeRadioButton.Checked = blnOptions(1) Or blnOptions(2) Or blnOptions(7)
+        OptInherit.Checked = blnOptions(8)
+        For Each strFolder As String In lstFolders
+            FnAddTextToListView(SourceGrid, strFolder, _accountCollection, "", blnLimitReached)
+            If blnLimitReached Then Exit For
+        Next
+        fnAdjustColumns()
+        ReadOnlyCheckBox.Checked = blnSubFolders
+        AuditCheckBox.Checked = blnFiles
+        OnceRadioButton.Checked = blnOptions(2)
+        DailyRadioButton.Checked = blnOptions(1)
+        ScheduleRadioButton.Checked = blnOptions(7)
+        WeeklyRadioButton.Checked = blnOptions(4)
+        MonthlyRadioButton.Checked = blnOptions(5)
+        InheritPermissionsCheckBox.Checked = blnOptions(6)
+        CheckStoredPermissions(If(blnOptions(8), FolderTree, CheckableFolderTree).Nodes, lstPermissions)
+        ' The access types as GetSelectedAceType stores them: Allow, Deny or Both.
+        IncludeSubfoldersCheckBox.Checked = lstAceTypes.Contains("Both") Or lstAceTypes.Contains(IncludeSubfoldersCheckBox.Text.Replace("&", ""))
+        AllowInheritCheckBox.Checked = lstAceTypes.Contains("Both") Or lstAceTypes.Contains(AllowInheritCheckBox.Text.Replace("&", ""))
+        ' The designer's OptDenyAccess is the "Allow" button, OptAllowAccess the "Deny" one.
+        OptDenyAccess.Checked = (strReplaceAceType = OptDenyAccess.Text.Replace("&", ""))
+        OptAllowAccess.Checked = (strReplaceAceType = OptAllowAccess.Text.Replace("&", ""))
+        If blnOptions(8) Then
+            CboScope.Text = strApplyonto
+            ChkInheritance.Checked = blnApplyMode
+        End If
+    End Sub
+
+    ''' <summary>The nodes (and their children) whose text is a stored permission are ticked.</summary>
+    Private Sub CheckStoredPermissions(ByVal objNodes As TreeNodeCollection, ByVal lstPermissions As List(Of String))
+        For Each objNode As TreeNode In objNodes
+            If lstPermissions.Contains(objNode.Text) Then objNode.Checked = True
+            CheckStoredPermissions(objNode.Nodes, lstPermissions)
+        Next
     End Sub
 
     ''' <summary>Closing a wizard that was not finished asks first; No keeps it open.</summary>
@@ -668,6 +785,14 @@ Partial Friend Class RevokePermissionWizard
             MessageBox.Show("Template already exists.", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
+        SaveTemplate(strName)
+    End Sub
+
+    ''' <summary>
+    ''' The choices stored as the template strName (replacing its rows; the description of a
+    ''' template loaded by Saved Templates' Edit is kept), and the run is recorded under that name.
+    ''' </summary>
+    Private Sub SaveTemplate(ByVal strName As String)
         If RevokeMode = 2 Then CollectSelectedPermissionsForReplace() Else CollectSelectedPermissions()
         Dim objConn As Object = Nothing
         Dim strPrefix As String = "["
@@ -680,7 +805,7 @@ Partial Friend Class RevokePermissionWizard
                 If Not ReportHelpers.OpenDBConnectionEx(objConn, GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER)) Then Exit Sub
             End If
             SaveRevokeSettings(objConn, strPrefix, strName, REPORT_ID, {"tblRevokeSharedFoldersList", "tblRevokeSelectedOrphanedSIDs", "tblRevokeSelectedPermissions", "tblRevokeSelectedAceTypes", "tblRevokeoptions", "tblReplaceApplyontoOption", "tblReplaceAceTypes", "tblReplaceSelectedEntries", "tblRevokeAccountsList", "tblRevokeSearchReports"}, "[Name]")
-            ReportHelpers.ExecuteTaskSQL(objConn, "INSERT INTO " & strPrefix & "tblRevokeSearchReports] ([TaskName], [Description]) VALUES (?, ?)", strName, "")
+            ReportHelpers.ExecuteTaskSQL(objConn, "INSERT INTO " & strPrefix & "tblRevokeSearchReports] ([TaskName], [Description]) VALUES (?, ?)", strName, ReportDescription & "")
             For Each objRow As DataGridViewRow In TargetGrid.Rows
                 If Not objRow.IsNewRow Then ReportHelpers.ExecuteTaskSQL(objConn, "INSERT INTO " & strPrefix & "tblRevokeAccountsList] ([TaskName], [ServerName], [Account Name], [ReportID]) VALUES (?, ?, ?, ?)", strName, CStr(objRow.Tag & "").TrimStart("\"c), Trim(objRow.Cells(0).Value & ""), REPORT_ID)
             Next

@@ -40,6 +40,8 @@ Partial Friend Class RevokePermissionWizard
                         Grouping(SourceGrid)
                     End If
                     SaveSearch(False, strRptName)
+                    ' The edit is stored over the template Saved Templates opened.
+                    SaveTemplate(strRptName)
                     _searchInfo.IsSearchReport = True
                     Me.DialogResult = System.Windows.Forms.DialogResult.Yes
                     _isClosing = True
