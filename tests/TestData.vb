@@ -39,14 +39,17 @@ Friend Module TestData
 
     ' What a test class that opens the main program's (008) windows leaves for the next one: none
     ' of them. Every open form is disposed (a main window left shown and disabled kept the next
-    ' class's dialogs from closing), and so is the main window's default instance that the jobs
-    ' name (My.Forms.MainForm), which the next class then gets new.
+    ' class's dialogs from closing), and so are the default instances that the jobs name
+    ' (My.Forms.MainForm, and My.Forms.frmScheduleTask, which the main window keeps hidden, out of
+    ' OpenForms, once shown), which the next class then gets new.
     Friend Sub DisposeOpenForms(ByVal objShell As Assembly)
         For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
             frmOpen.Dispose()
         Next
         Dim objForms As Object = objShell.GetType("My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
-        objForms.GetType().GetProperty("MainForm").SetValue(objForms, Nothing)
+        For Each strForm As String In {"MainForm", "frmScheduleTask"}
+            objForms.GetType().GetProperty(strForm).SetValue(objForms, Nothing)
+        Next
     End Sub
 
     ' The table names of an Access file, through ADOX.
