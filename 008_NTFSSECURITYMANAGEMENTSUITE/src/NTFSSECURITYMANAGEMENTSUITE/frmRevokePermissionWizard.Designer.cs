@@ -379,6 +379,11 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 			string sRevokeSuffix = RevokeSuffix;
 			CommonModules.DataAccess.GetSelectedRevokeLevels(TaskName, ref bApplyUptoNlevel, ref bApplyonNlevel, ref bApplyafterNlevel, ref bApplyLeafNodes, ref nSubfolderlevel, ref sRevokeSuffix);
 			RevokeSuffix = sRevokeSuffix;
+			this.Subfolderlevel = nSubfolderlevel;
+			this.ApplyUptoNlevel = bApplyUptoNlevel;
+			this.ApplyonNlevel = bApplyonNlevel;
+			this.ApplyafterNlevel = bApplyafterNlevel;
+			this.ApplyLeafNodes = bApplyLeafNodes;
 			if (bApplyUptoNlevel)
 			{
 				oLevelForm.btnApplyUpto.Checked = true;
