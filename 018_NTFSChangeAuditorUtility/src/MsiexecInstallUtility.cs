@@ -97,14 +97,14 @@ namespace NTFSChangeAuditorUtility
             switch (InstallerAction)
             {
                 case MsiexecInstallUtility.Action.Install:
-                    // No space is placed before /qn, so the switch follows the closing quote
-                    // directly.
-                    return String.Format("/i \"{0}\"" + "/qn", safeArgument);
+                    // A space is placed before /qn, so the switch stays separate from the closing
+                    // quote.
+                    return String.Format("/i \"{0}\"" + " /qn", safeArgument);
                 case MsiexecInstallUtility.Action.Uninstall:
                     // Uninstall uses /qr, a reduced UI, while install and repair use /qn, no UI.
                     return String.Format("/uninstall \"{0}\" /qr", safeArgument);
                 case MsiexecInstallUtility.Action.Repair:
-                    return String.Format("/f \"{0}\"" + "/qn", safeArgument);
+                    return String.Format("/f \"{0}\"" + " /qn", safeArgument);
             }
             // An unknown action runs msiexec with no arguments.
             return String.Empty;
