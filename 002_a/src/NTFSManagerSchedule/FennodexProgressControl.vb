@@ -15,16 +15,16 @@ Public Class FennodexProgressControl
 
     Public Sub Initialize()
         ' Dropping to zero columns first discards old cells and their colours before rebuilding.
-        My.Forms.LTGFg.fennodexProgBar.ColumnCount = 0
-        My.Forms.LTGFg.fennodexProgBar.RowCount = 1
-        My.Forms.LTGFg.fennodexProgBar.ColumnCount = 50
-        My.Forms.LTGFg.fennodexProgBar.Rows(0).Height = My.Forms.LTGFg.fennodexProgBar.Height
-        My.Forms.LTGFg.fennodexProgBar.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
-        My.Forms.LTGFg.fennodexProgBar.DefaultCellStyle.BackColor = My.Forms.LTGFg.fennodexProgBar.BackgroundColor
-        My.Forms.LTGFg.fennodexProgBar.AllowUserToResizeColumns = False
-        My.Forms.LTGFg.fennodexProgBar.AllowUserToResizeRows = False
-        My.Forms.LTGFg.fennodexProgBar.CellBorderStyle = DataGridViewCellBorderStyle.None
-        My.Forms.LTGFg.fennodexProgBar.Columns(25).Width = 25
+        My.Forms.frmManagerExport.fennodexProgBar.ColumnCount = 0
+        My.Forms.frmManagerExport.fennodexProgBar.RowCount = 1
+        My.Forms.frmManagerExport.fennodexProgBar.ColumnCount = 50
+        My.Forms.frmManagerExport.fennodexProgBar.Rows(0).Height = My.Forms.frmManagerExport.fennodexProgBar.Height
+        My.Forms.frmManagerExport.fennodexProgBar.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
+        My.Forms.frmManagerExport.fennodexProgBar.DefaultCellStyle.BackColor = My.Forms.frmManagerExport.fennodexProgBar.BackgroundColor
+        My.Forms.frmManagerExport.fennodexProgBar.AllowUserToResizeColumns = False
+        My.Forms.frmManagerExport.fennodexProgBar.AllowUserToResizeRows = False
+        My.Forms.frmManagerExport.fennodexProgBar.CellBorderStyle = DataGridViewCellBorderStyle.None
+        My.Forms.frmManagerExport.fennodexProgBar.Columns(25).Width = 25
     End Sub
 
     Public ReadOnly Property Value() As Integer
@@ -41,23 +41,23 @@ Public Class FennodexProgressControl
         Me.m_Value = CInt(Me.m_passCount / Me.m_Maximum * 100 / 2)
         If Me.m_Value > 0 Then
             For i As Integer = 0 To Me.m_Value - 1
-                My.Forms.LTGFg.fennodexProgBar.Rows(0).Cells(i).Style.BackColor = Color.DarkBlue
+                My.Forms.frmManagerExport.fennodexProgBar.Rows(0).Cells(i).Style.BackColor = Color.DarkBlue
             Next
 
-            My.Forms.LTGFg.fennodexProgBar.Rows(0).Cells(25).Value = Me.m_Value * 2
+            My.Forms.frmManagerExport.fennodexProgBar.Rows(0).Cells(25).Value = Me.m_Value * 2
 
             ' Redraws only when the percentage changes.
             If Me.m_lastPercent <> Me.m_Value * 2 Then
                 Me.m_lastPercent = Me.m_Value * 2
-                My.Forms.LTGFg.fennodexProgBar.Refresh()
+                My.Forms.frmManagerExport.fennodexProgBar.Refresh()
             End If
             If Me.m_Value = 25 Then
                 ' White text stays readable once the blue fill reaches the middle cell.
-                My.Forms.LTGFg.fennodexProgBar.Rows(0).Cells(25).Style.ForeColor = Color.White
+                My.Forms.frmManagerExport.fennodexProgBar.Rows(0).Cells(25).Style.ForeColor = Color.White
             End If
             ' Clears the text at 100%.
             If Me.m_Value = 50 Then
-                My.Forms.LTGFg.fennodexProgBar.Rows(0).Cells(25).Value = String.Empty
+                My.Forms.frmManagerExport.fennodexProgBar.Rows(0).Cells(25).Value = String.Empty
             End If
         End If
     End Sub

@@ -17,7 +17,7 @@ Imports Pelvera.ReportServices
 #End Region
 
 Namespace NTFSManagerSchedule
-Partial Friend Class LTGFg
+Partial Friend Class frmManagerExport
     Inherits System.Windows.Forms.Form
 
 #Region "Variables"

@@ -21,7 +21,7 @@ Imports System.Threading.Thread
 Imports System.Net.Mail
 
 Namespace NTFSManagerSchedule
-Partial Friend Class LTGFg
+Partial Friend Class frmManagerExport
     Inherits System.Windows.Forms.Form
 
 

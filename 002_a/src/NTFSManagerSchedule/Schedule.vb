@@ -1,7 +1,7 @@
 Imports NTFSSecurityManagementSuiteCommon
 
 Namespace NTFSManagerSchedule
-Partial Class LTGFg
+Partial Class frmManagerExport
     Inherits Form
 
 #Region " Private Methods "

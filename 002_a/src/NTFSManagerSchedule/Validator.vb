@@ -13,7 +13,7 @@ Imports NTFSSecurityManagementSuite = Pelvera.NTFSSecurityManagementSuite
 Imports NTFSAuditorAnalyser = Pelvera.NTFSAuditor.Analyser
 
 Namespace NTFSManagerSchedule
-Partial Class LTGFg
+Partial Class frmManagerExport
     Inherits System.Windows.Forms.Form
 
 

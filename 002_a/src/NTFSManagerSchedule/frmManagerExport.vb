@@ -3,7 +3,7 @@ Imports System.Security.Principal
 
 Namespace NTFSManagerSchedule
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
-Partial Friend Class LTGFg
+Partial Friend Class frmManagerExport
 	Inherits System.Windows.Forms.Form
 #Region "Windows Form Designer generated code "
 	'Required by the Windows Form Designer
@@ -60,7 +60,7 @@ Partial Friend Class LTGFg
 		Dim DataGridViewCellStyle2 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle
 		Dim DataGridViewCellStyle3 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle
 		Dim DataGridViewCellStyle4 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle
-		Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(LTGFg))
+		Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmManagerExport))
 		Me.fennodexProgBar = New System.Windows.Forms.DataGridView
 		Me.txtFolderName = New System.Windows.Forms.TextBox
 		Me.txtStatus = New System.Windows.Forms.TextBox

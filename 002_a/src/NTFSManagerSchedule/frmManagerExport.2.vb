@@ -8,7 +8,7 @@ Imports System.Security.Principal
 Imports Pelvera.ReportServices
 
 Namespace NTFSManagerSchedule
-Partial Class LTGFg
+Partial Class frmManagerExport
     Inherits System.Windows.Forms.Form
 
     ''' <summary>

@@ -5,7 +5,7 @@ Imports Pelvera.NTFSManager.Analyser
 Imports Pelvera.NTFSAuditor.Analyser
 
 Namespace NTFSManagerSchedule
-Partial Friend Class LTGFg
+Partial Friend Class frmManagerExport
     Inherits System.Windows.Forms.Form
 
 #Region "Variables"

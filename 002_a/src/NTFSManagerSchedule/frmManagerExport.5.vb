@@ -1,7 +1,7 @@
 Imports NTFSSecurityManagementSuiteCommon
 
 Namespace NTFSManagerSchedule
-Partial Friend Class LTGFg
+Partial Friend Class frmManagerExport
     Inherits System.Windows.Forms.Form
 
 #Region " Permission Manager , Revoke Account , Specify Manage Rights "

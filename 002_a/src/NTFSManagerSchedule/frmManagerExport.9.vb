@@ -4,7 +4,7 @@ Imports NTFSSecurityManagementSuiteCommon
 Imports Pelvera.ReportServices
 
 Namespace NTFSManagerSchedule
-Partial Friend Class LTGFg
+Partial Friend Class frmManagerExport
     Inherits System.Windows.Forms.Form
 
 #Region " Variables Declaration "

@@ -1,7 +1,7 @@
 Imports NTFSSecurityManagementSuiteCommon
 
 Namespace NTFSManagerSchedule
-Partial Friend Class LTGFg
+Partial Friend Class frmManagerExport
 
     ''' <summary>
     ''' The scheduler starts the program with the task name as its command line; the window loads
@@ -9,7 +9,7 @@ Partial Friend Class LTGFg
     ''' </summary>
     <STAThread>
     Public Shared Sub Main()
-        Application.Run(My.Forms.LTGFg)
+        Application.Run(My.Forms.frmManagerExport)
     End Sub
 
     ''' <summary>The categories PermissionAnalyser.GetReportCategoryIDForReport returns.</summary>

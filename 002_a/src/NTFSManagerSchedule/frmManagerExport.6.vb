@@ -1,6 +1,6 @@
 Imports NTFSSecurityManagementSuiteCommon
 Namespace NTFSManagerSchedule
-Partial Friend Class LTGFg
+Partial Friend Class frmManagerExport
     Inherits System.Windows.Forms.Form
 
     ''' <summary>

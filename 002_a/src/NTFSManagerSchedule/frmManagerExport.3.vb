@@ -5,7 +5,7 @@ Imports VB = Microsoft.VisualBasic
 Imports NTFSSecurityManagementSuiteCommon
 
 Namespace NTFSManagerSchedule
-Partial Friend Class LTGFg
+Partial Friend Class frmManagerExport
     Inherits System.Windows.Forms.Form
     Dim ad As Object
     ''' <summary>

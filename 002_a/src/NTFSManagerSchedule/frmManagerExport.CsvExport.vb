@@ -1,5 +1,5 @@
 Namespace NTFSManagerSchedule
-Partial Friend Class LTGFg
+Partial Friend Class frmManagerExport
     Inherits System.Windows.Forms.Form
 
 #Region "Variable Declaration"

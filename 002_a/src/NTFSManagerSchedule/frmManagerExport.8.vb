@@ -4,7 +4,7 @@ Imports VB = Microsoft.VisualBasic
 Imports System.IO
 Imports NTFSSecurityManagementSuiteCommon
 Namespace NTFSManagerSchedule
-Partial Friend Class LTGFg
+Partial Friend Class frmManagerExport
     Inherits System.Windows.Forms.Form
 
 
