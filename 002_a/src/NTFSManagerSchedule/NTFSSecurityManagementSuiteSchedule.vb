@@ -43,9 +43,9 @@ Partial Friend Class frmManagerExport
 
         objDH.CheckDb("ViewReport")
 
-        Bf09OZ = Command()
+        strTaskName = Command()
 
-        Text = "PelveraNTFSSecurityManagementSuite - Task Scheduler - " & Bf09OZ
+        Text = "PelveraNTFSSecurityManagementSuite - Task Scheduler - " & strTaskName
 
         If Not TaskExists() Then
             ab = False
@@ -63,7 +63,7 @@ Partial Friend Class frmManagerExport
             Exit Sub
         End If
 
-        sDBType = FindTaskBackEndDB(mGlob.CurrentPath("Schedules.XML"), Bf09OZ, bIsRestore)
+        sDBType = FindTaskBackEndDB(mGlob.CurrentPath("Schedules.XML"), strTaskName, bIsRestore)
 
         If String.IsNullOrEmpty(sDBType) Then
             ab = False
@@ -126,11 +126,11 @@ Partial Friend Class frmManagerExport
         ADConnectionManager.CurrentAuthMode = CurrentAuthMode
 
         If BackEndDatabase = 0 Then
-            If OpenRecordBase("Select * from tblScheduleMain where lcase(TaskName) = " & Quotes(LCase(Bf09OZ)), mGlob.CurrentPath("NTFSManagerInfo.src")) = False Then
+            If OpenRecordBase("Select * from tblScheduleMain where lcase(TaskName) = " & Quotes(LCase(strTaskName)), mGlob.CurrentPath("NTFSManagerInfo.src")) = False Then
                 End
             End If
         Else
-            If OpenRecordBase("Select * from [" & ADConnectionManager.GetSQLTablesName & "InfotblScheduleMain] where LOWER(TaskName) = " & Quotes(LCase(Bf09OZ)), ADConnectionManager.GetSQLDBName) = False Then
+            If OpenRecordBase("Select * from [" & ADConnectionManager.GetSQLTablesName & "InfotblScheduleMain] where LOWER(TaskName) = " & Quotes(LCase(strTaskName)), ADConnectionManager.GetSQLDBName) = False Then
                 End
             End If
         End If
@@ -140,10 +140,10 @@ Partial Friend Class frmManagerExport
             ac = vb.CreateObject("ADODB.Recordset")
             aa.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src"))
             ac.CursorLocation = 3
-            ac.Open("Select * from tblScheduleMain where lcase(TaskName) = " & Quotes(LCase(Bf09OZ)), aa, 2, 3)
+            ac.Open("Select * from tblScheduleMain where lcase(TaskName) = " & Quotes(LCase(strTaskName)), aa, 2, 3)
         Else
             If OpenDBConnectionEx(aa, ADConnectionManager.GetSQLDBName) = True Then
-                Call OpenRecordsetEx_WithLocation(aa, ac, "Select * from [" & ADConnectionManager.GetSQLTablesName & "InfotblScheduleMain] where LOWER(TaskName) = " & Quotes(LCase(Bf09OZ)), CursorLocationEnum.adUseClient)
+                Call OpenRecordsetEx_WithLocation(aa, ac, "Select * from [" & ADConnectionManager.GetSQLTablesName & "InfotblScheduleMain] where LOWER(TaskName) = " & Quotes(LCase(strTaskName)), CursorLocationEnum.adUseClient)
             Else
                 End
             End If
@@ -155,19 +155,19 @@ Partial Friend Class frmManagerExport
 
         If z = "Grant Permissions" Then
 
-            Call GetManagerScheduledReportUserAndShareListSelectionProperties(Bf09OZ, mGlob.CurrentPath("NTFSManagerInfo.src"), ci5Zn, IE2ylZ, am)
+            Call GetManagerScheduledReportUserAndShareListSelectionProperties(strTaskName, mGlob.CurrentPath("NTFSManagerInfo.src"), ci5Zn, IE2ylZ, am)
         ElseIf z = "Revoke Permissions" Then
 
-            Call GetManagerScheduledReportUserAndShareListSelectionProperties(Bf09OZ, mGlob.CurrentPath("NTFSManagerInfo.src"), ci5Zn, IE2ylZ, am)
+            Call GetManagerScheduledReportUserAndShareListSelectionProperties(strTaskName, mGlob.CurrentPath("NTFSManagerInfo.src"), ci5Zn, IE2ylZ, am)
 
         End If
 
         If ci5Zn = 0 Then
 
             If BackEndDatabase = 0 Then
-                ac.Open("Select * From tblSchedules Where lcase(TaskName) = " & Quotes(LCase(Bf09OZ)), aa, 2, 3)
+                ac.Open("Select * From tblSchedules Where lcase(TaskName) = " & Quotes(LCase(strTaskName)), aa, 2, 3)
             Else
-                Call OpenRecordsetEx_WithLocation(aa, ac, "Select * From [" & ADConnectionManager.GetSQLTablesName & "InfotblSchedules] Where LOWER(TaskName) = " & Quotes(LCase(Bf09OZ)), CursorLocationEnum.adUseClient)
+                Call OpenRecordsetEx_WithLocation(aa, ac, "Select * From [" & ADConnectionManager.GetSQLTablesName & "InfotblSchedules] Where LOWER(TaskName) = " & Quotes(LCase(strTaskName)), CursorLocationEnum.adUseClient)
             End If
 
             If ac.EOF Then

@@ -8,7 +8,7 @@ Partial Friend Class frmManagerExport
     Inherits Form
 
     ''' <summary>
-    ''' Copies the saved entry types for task Bf09OZ from the settings database into the working
+    ''' Copies the saved entry types for task strTaskName from the settings database into the working
     ''' database. Every call appends, and rows already present for the task are left as they are.
     ''' </summary>
     Private Sub bu()
@@ -36,12 +36,12 @@ Partial Friend Class frmManagerExport
         If lcon_bl.State And lcon_bl_bm.State Then
             ' Cursor type 0 and lock type 1 mean forward-only and read-only. One pass over the
             ' rows is all the copy needs.
-            lrst.Open("Select * from [" & ltablename & "tblManagerReplaceAceTypes] where TaskName = " & mGlob.Quotes(Bf09OZ), lcon_bl, 0, 1)
+            lrst.Open("Select * from [" & ltablename & "tblManagerReplaceAceTypes] where TaskName = " & mGlob.Quotes(strTaskName), lcon_bl, 0, 1)
             If lrst.State Then
                 Do While Not lrst.EOF
                     ' The target name always carries the prefix and the table time stamp, whatever
                     ' the backend. Each source row gives exactly one insert.
-                    lcon_bl_bm.Execute("Insert into [" & ADConnectionManager.GetSQLTablesName & ad.Gstr_TableTimeStamp & "tblReplaceAceTypes] ([TaskName],[Name]) values (" & mGlob.Quotes(Bf09OZ) & "," & mGlob.Quotes(lrst("Name").value) & ")")
+                    lcon_bl_bm.Execute("Insert into [" & ADConnectionManager.GetSQLTablesName & ad.Gstr_TableTimeStamp & "tblReplaceAceTypes] ([TaskName],[Name]) values (" & mGlob.Quotes(strTaskName) & "," & mGlob.Quotes(lrst("Name").value) & ")")
                     lrst.MoveNext
                 Loop
                 lrst.Close()
@@ -78,10 +78,10 @@ Partial Friend Class frmManagerExport
             ltablename = ADConnectionManager.GetSQLTablesName + "Info"
         End If
         If lcon_bl.State And lcon_bl_bm.State Then
-            lrst.Open("Select * from [" & ltablename & "tblManagerReplaceApplyontoOption] where TaskName = " & mGlob.Quotes(Bf09OZ), lcon_bl, 0, 1)
+            lrst.Open("Select * from [" & ltablename & "tblManagerReplaceApplyontoOption] where TaskName = " & mGlob.Quotes(strTaskName), lcon_bl, 0, 1)
             If lrst.State Then
                 Do While Not lrst.EOF
-                    lcon_bl_bm.Execute("Insert into [" & ADConnectionManager.GetSQLTablesName & ad.Gstr_TableTimeStamp & "tblReplaceApplyontoOption] ([TaskName],[Name],[Mode]) values (" & mGlob.Quotes(Bf09OZ) & "," & mGlob.Quotes(lrst("Name").value) & "," & mGlob.Quotes(lrst("Mode").value) & ")")
+                    lcon_bl_bm.Execute("Insert into [" & ADConnectionManager.GetSQLTablesName & ad.Gstr_TableTimeStamp & "tblReplaceApplyontoOption] ([TaskName],[Name],[Mode]) values (" & mGlob.Quotes(strTaskName) & "," & mGlob.Quotes(lrst("Name").value) & "," & mGlob.Quotes(lrst("Mode").value) & ")")
                     lrst.MoveNext
                 Loop
                 lrst.Close()
@@ -117,10 +117,10 @@ Partial Friend Class frmManagerExport
             ltablename = ADConnectionManager.GetSQLTablesName + "Info"
         End If
         If lcon_bl.State And lcon_bl_bm.State Then
-            lrst.Open("Select * from [" & ltablename & "tblManagerReplaceSelectedEntries] where TaskName = " & mGlob.Quotes(Bf09OZ), lcon_bl, 0, 1)
+            lrst.Open("Select * from [" & ltablename & "tblManagerReplaceSelectedEntries] where TaskName = " & mGlob.Quotes(strTaskName), lcon_bl, 0, 1)
             If lrst.State Then
                 Do While Not lrst.EOF
-                    lcon_bl_bm.Execute("Insert into [" & ADConnectionManager.GetSQLTablesName & ad.Gstr_TableTimeStamp & "tblReplaceSelectedEntries] ([TaskName],[User Name],[Share Path],[Old Permissions]) values (" & mGlob.Quotes(Bf09OZ) & "," & mGlob.Quotes(lrst("User Name").value) & "," & mGlob.Quotes(lrst("Share Path").value) & "," & mGlob.Quotes(lrst("Old Permissions").value) & ")")
+                    lcon_bl_bm.Execute("Insert into [" & ADConnectionManager.GetSQLTablesName & ad.Gstr_TableTimeStamp & "tblReplaceSelectedEntries] ([TaskName],[User Name],[Share Path],[Old Permissions]) values (" & mGlob.Quotes(strTaskName) & "," & mGlob.Quotes(lrst("User Name").value) & "," & mGlob.Quotes(lrst("Share Path").value) & "," & mGlob.Quotes(lrst("Old Permissions").value) & ")")
                     lrst.MoveNext
                 Loop
                 lrst.Close()

@@ -11,7 +11,7 @@ Partial Friend Class frmManagerExport
     ''' <summary>
     ''' Task name whose rows are copied; both methods filter the source table by it.
     ''' </summary>
-    Dim Bf09OZ As String
+    Dim strTaskName As String
     ''' -----------------------------------------------------------------------------
     ''' <summary>
     '''Purpose   : Saves the Revoke Shared Folders Information In tblRevokeManagerSharedFoldersList Table
@@ -41,14 +41,14 @@ Partial Friend Class frmManagerExport
             RetValIN = OpenConnection(DBObjIN, ad.DbName("Permission Manager"))
             ' The source is read once from start to end, so a forward-only, read-only cursor is
             ' enough.
-            locssrecOpen = OpenRecordSet(tmpRsFSIN, "SELECT * FROM [tblRevokeManagerSharedFoldersList] WHERE TaskName = " & Quotes(Bf09OZ) & "", DBObjSS, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
+            locssrecOpen = OpenRecordSet(tmpRsFSIN, "SELECT * FROM [tblRevokeManagerSharedFoldersList] WHERE TaskName = " & Quotes(strTaskName) & "", DBObjSS, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
             ' WHERE 1=2 returns no rows but gives an updatable recordset with the table's columns,
             ' so new rows can be appended without loading the existing ones.
             locinforecOpen = OpenRecordSet(tmpRsFSSS, "SELECT * FROM [tblRevokeManagerSharedFoldersList] WHERE 1=2", DBObjIN, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic, mGlob.CursorLocationEnum.adUseServer)
         Else
             RetValS = OpenDBConnectionEx(DBObjSS, ADConnectionManager.GetSQLDBName)
             RetValIN = OpenDBConnectionEx(DBObjIN, ad.SingleSQLDbName("Permission Manager"))
-            locssrecOpen = OpenRecordsetEx(DBObjSS, tmpRsFSIN, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & "InfotblRevokeManagerSharedFoldersList] WHERE TaskName = " & Quotes(Bf09OZ) & "")
+            locssrecOpen = OpenRecordsetEx(DBObjSS, tmpRsFSIN, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & "InfotblRevokeManagerSharedFoldersList] WHERE TaskName = " & Quotes(strTaskName) & "")
             locinforecOpen = OpenRecordsetEx(DBObjIN, tmpRsFSSS, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & ad.Gstr_TableTimeStamp & "tblRevokeManagerSharedFoldersList] WHERE 1=2")
         End If
         ' Each step runs only if every earlier open succeeded; a failure at any level copies
@@ -159,13 +159,13 @@ Partial Friend Class frmManagerExport
         If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             RetValS = OpenConnection(DBObjSS, mGlob.CurrentPath("NTFSManagerInfo.src", True))
             RetValIN = OpenConnection(DBObjIN, ad.DbName("Permission Manager"))
-            locssrecOpen = OpenRecordSet(tmpRsFSIN, "SELECT * FROM [tblRevokeManageroptions] WHERE TaskName = " & Quotes(Bf09OZ) & "", DBObjSS, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
+            locssrecOpen = OpenRecordSet(tmpRsFSIN, "SELECT * FROM [tblRevokeManageroptions] WHERE TaskName = " & Quotes(strTaskName) & "", DBObjSS, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
             ' Empty recordset used only to append rows, as with WHERE 1=2 in xAYKJZ.
             locinforecOpen = OpenRecordSet(tmpRsFSSS, "SELECT * FROM [tblRevokeManageroptions] WHERE 1=2", DBObjIN, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic, mGlob.CursorLocationEnum.adUseServer)
         Else
             RetValS = OpenDBConnectionEx(DBObjSS, ADConnectionManager.GetSQLDBName)
             RetValIN = OpenDBConnectionEx(DBObjIN, ad.SingleSQLDbName("Permission Manager"))
-            locssrecOpen = OpenRecordsetEx(DBObjSS, tmpRsFSIN, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & "InfotblRevokeManageroptions] WHERE TaskName = " & Quotes(Bf09OZ) & "")
+            locssrecOpen = OpenRecordsetEx(DBObjSS, tmpRsFSIN, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & "InfotblRevokeManageroptions] WHERE TaskName = " & Quotes(strTaskName) & "")
             locinforecOpen = OpenRecordsetEx(DBObjIN, tmpRsFSSS, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & ad.Gstr_TableTimeStamp & "tblRevokeManageroptions] WHERE 1=2")
         End If
         If RetValS Then '#1

@@ -7,7 +7,7 @@ Partial Friend Class frmManagerExport
     Private ac As Object
 
     ''' <summary>
-    ''' Copies the folder-level revoke options of task Bf09OZ from the settings source into the
+    ''' Copies the folder-level revoke options of task strTaskName from the settings source into the
     ''' Permission Manager database, one new row per source row.
     ''' </summary>
     Private Sub bg()
@@ -32,7 +32,7 @@ Partial Friend Class frmManagerExport
             isConnectionOpenedNTFSAudit = OpenConnection(objSecond, ad.DbName("Permission Manager"))
             ' The source cursor is forward-only and read-only because rows are only read once in
             ' order.
-            isRecordSetOpenedSource = OpenRecordSet(rsSource, "SELECT * FROM [tblRevokeManagerFolderLevels] WHERE TaskName = " & Quotes(Me.Bf09OZ), objmun, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient)
+            isRecordSetOpenedSource = OpenRecordSet(rsSource, "SELECT * FROM [tblRevokeManagerFolderLevels] WHERE TaskName = " & Quotes(Me.strTaskName), objmun, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient)
             ' WHERE 1=2 returns no rows, giving an empty recordset with the destination schema
             ' that is used only for AddNew; the optimistic lock allows Update.
             isRecordSetOpenedDestination = OpenRecordSet(rsDestination, "SELECT * FROM [tblRevokeManagerFolderLevels] WHERE 1=2", objSecond, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic, CursorLocationEnum.adUseServer)
@@ -41,7 +41,7 @@ Partial Friend Class frmManagerExport
             isConnectionOpenedNTFSAudit = OpenDBConnectionEx(objSecond, ad.SingleSQLDbName("Permission Manager"))
             ' On SQL Server the source is also filtered by ReportID taken from ac("Report Name"),
             ' so only rows for that report are copied.
-            isRecordSetOpenedSource = OpenRecordsetEx(objmun, rsSource, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & "InfotblRevokeManagerFolderLevels] WHERE TaskName = " & Quotes(Me.Bf09OZ) & " AND ReportID = " & Quotes(Me.ac("Report Name").value))
+            isRecordSetOpenedSource = OpenRecordsetEx(objmun, rsSource, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & "InfotblRevokeManagerFolderLevels] WHERE TaskName = " & Quotes(Me.strTaskName) & " AND ReportID = " & Quotes(Me.ac("Report Name").value))
             ' Gstr_TableTimeStamp is part of the destination table name, so each value of it
             ' addresses a separate table.
             isRecordSetOpenedDestination = OpenRecordsetEx(objSecond, rsDestination, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & ad.Gstr_TableTimeStamp & "tblRevokeManagerFolderLevels] WHERE 1=2")
@@ -125,7 +125,7 @@ Partial Friend Class frmManagerExport
     End Sub
 
     ''' <summary>
-    ''' Copies the shared-folder list of task Bf09OZ into the Permission Manager database in the
+    ''' Copies the shared-folder list of task strTaskName into the Permission Manager database in the
     ''' same way as bg.
     ''' </summary>
     Private Sub bh()
@@ -143,14 +143,14 @@ Partial Friend Class frmManagerExport
         If BackEndDatabase = 0 Then
             isConnectionOpenedSource = OpenConnection(objmun, mGlob.CurrentPath("NTFSManagerInfo.src", True))
             isConnectionOpenedNTFSAudit = OpenConnection(objSecond, ad.DbName("Permission Manager"))
-            isRecordSetOpenedSource = OpenRecordSet(rsSource, "SELECT * FROM [tblManagerSharedFoldersList] WHERE TaskName = " & Quotes(Me.Bf09OZ), objmun, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient)
+            isRecordSetOpenedSource = OpenRecordSet(rsSource, "SELECT * FROM [tblManagerSharedFoldersList] WHERE TaskName = " & Quotes(Me.strTaskName), objmun, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient)
             isRecordSetOpenedDestination = OpenRecordSet(rsDestination, "SELECT * FROM [tblManagerSharedFoldersList] WHERE 1=2", objSecond, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic, CursorLocationEnum.adUseServer)
         Else
             isConnectionOpenedSource = OpenDBConnectionEx(objmun, ADConnectionManager.GetSQLDBName)
             isConnectionOpenedNTFSAudit = OpenDBConnectionEx(objSecond, ad.SingleSQLDbName("Permission Manager"))
             ' On SQL Server the source is InfotblGrantSharedFoldersList, filtered by task name
             ' only, so it must expose the same seven columns copied below.
-            isRecordSetOpenedSource = OpenRecordsetEx(objmun, rsSource, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & "InfotblGrantSharedFoldersList] WHERE TaskName = " & Quotes(Me.Bf09OZ))
+            isRecordSetOpenedSource = OpenRecordsetEx(objmun, rsSource, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & "InfotblGrantSharedFoldersList] WHERE TaskName = " & Quotes(Me.strTaskName))
             ' WHERE 1=2 yields an empty destination recordset used only to append rows.
             isRecordSetOpenedDestination = OpenRecordsetEx(objSecond, rsDestination, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & ad.Gstr_TableTimeStamp & "tblManagerSharedFoldersList] WHERE 1=2")
         End If

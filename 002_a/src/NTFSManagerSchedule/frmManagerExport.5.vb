@@ -29,7 +29,7 @@ Partial Friend Class frmManagerExport
             FoundConnection = OpenConnection(SecuritySuiteDbconn, mGlob.CurrentPath("NTFSManagerInfo.src", True))
             foundConnection3 = OpenConnection(rsOptions, ad.DbName("Permission Manager"))
 
-            FoundRecordSet = OpenRecordSet(CurrRecordSet, "SELECT * FROM [tblManagerSelectedApplyRules]" & " WHERE TaskName = " & Quotes(Bf09OZ), SecuritySuiteDbconn, mGlob.CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
+            FoundRecordSet = OpenRecordSet(CurrRecordSet, "SELECT * FROM [tblManagerSelectedApplyRules]" & " WHERE TaskName = " & Quotes(strTaskName), SecuritySuiteDbconn, mGlob.CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
             ' WHERE 1=2 returns no rows. It opens the target table's schema so that AddNew and
             ' Update can append rows, with an optimistic lock so the rows can be written.
             FoundRecordSet3 = OpenRecordSet(nRecordEffected, "SELECT * FROM [tblManagerSelectedApplyRules]" & " WHERE 1=2", rsOptions, mGlob.CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic, mGlob.CursorLocationEnum.adUseServer)
@@ -41,7 +41,7 @@ Partial Friend Class frmManagerExport
 
             ' On SQL Server the source table carries the tables prefix plus "Info", while the
             ' target below carries the prefix plus the time-stamp part.
-            FoundRecordSet = OpenRecordsetEx(SecuritySuiteDbconn, CurrRecordSet, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName() & "InfotblManagerSelectedApplyRules]" & " WHERE TaskName = " & Quotes(Bf09OZ) & " ")
+            FoundRecordSet = OpenRecordsetEx(SecuritySuiteDbconn, CurrRecordSet, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName() & "InfotblManagerSelectedApplyRules]" & " WHERE TaskName = " & Quotes(strTaskName) & " ")
 
             FoundRecordSet3 = OpenRecordsetEx(rsOptions, nRecordEffected, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "tblManagerSelectedApplyRules]" & " WHERE 1=2")
 
@@ -185,7 +185,7 @@ Partial Friend Class frmManagerExport
         If DbConn.State And DbPermissionConn.State Then
 
             ' 0 and 1 are adOpenForwardOnly and adLockReadOnly: a single read pass over the rows.
-            oRecordset.Open("Select * from [" & tableName & "tblRevokeManagerAccountsList] where TaskName = " & Quotes(Bf09OZ), DbConn, 0, 1)
+            oRecordset.Open("Select * from [" & tableName & "tblRevokeManagerAccountsList] where TaskName = " & Quotes(strTaskName), DbConn, 0, 1)
             If oRecordset.State Then
                 While Not (oRecordset.EOF)
                     ' The target name is built from the SQL tables prefix and time stamp for both
@@ -239,7 +239,7 @@ Partial Friend Class frmManagerExport
 
             ' This is empty for Access and the SQL prefix plus "Info" for SQL Server, matching
             ' CopyRevokeManagerAccounts.
-            oRecordset.Open("Select * from [" & tableName & "tblManagerAccountsList] where TaskName = " & Quotes(Bf09OZ), DbConn, 0, 1)
+            oRecordset.Open("Select * from [" & tableName & "tblManagerAccountsList] where TaskName = " & Quotes(strTaskName), DbConn, 0, 1)
             If oRecordset.State Then
                 While Not (oRecordset.EOF)
                     InsertAccountRow(DbPermissionConn, ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "tblManagerAccountsList", oRecordset("ReportID").value, oRecordset("ServerName").value, oRecordset("Account Name").value)
@@ -263,7 +263,7 @@ Partial Friend Class frmManagerExport
     End Sub
 
     ''' <summary>
-    ''' Appends one row through positional parameters. TaskName always comes from Bf09OZ, not from
+    ''' Appends one row through positional parameters. TaskName always comes from strTaskName, not from
     ''' the source row.
     ''' </summary>
     Private Sub InsertAccountRow(ByVal conn As Object, ByVal targetTable As String, ByVal reportID As Object, ByVal serverName As Object, ByVal accountName As Object)
@@ -271,7 +271,7 @@ Partial Friend Class frmManagerExport
         cmd.ActiveConnection = conn
         cmd.CommandText = "Insert into [" & targetTable & "] ([TaskName],[ReportID],[ServerName],[Account Name]) values (?,?,?,?)"
         ' The order of these values must match the order of the four ? markers in the column list.
-        For Each v As Object In New Object() {Bf09OZ, reportID, serverName, accountName}
+        For Each v As Object In New Object() {strTaskName, reportID, serverName, accountName}
             Dim paramValue As Object
             Dim paramSize As Integer = 1
             ' Nothing and DBNull are both stored as a database NULL.

@@ -22,7 +22,7 @@ Partial Friend Class frmManagerExport
     End Function
 
     ''' <summary>
-    ''' Copies the stored revoke permissions of task Bf09OZ into this run's table in the Permission
+    ''' Copies the stored revoke permissions of task strTaskName into this run's table in the Permission
     ''' Manager database. The three methods below follow the same steps for their own tables.
     ''' </summary>
     Private Sub Add_RevokePermissions()
@@ -51,14 +51,14 @@ Partial Friend Class frmManagerExport
         ' Copying starts only when both connections report open; otherwise no row is copied.
         If Lc_Con.State And Lc_Con1.State Then
 
-            Lc_Rs = CreateSqlCommand(Lc_Con, "Select * from [" & Lc_SQLTabName & "tblRevokeManagerPermissions] where TaskName = ?", Bf09OZ).Execute()
+            Lc_Rs = CreateSqlCommand(Lc_Con, "Select * from [" & Lc_SQLTabName & "tblRevokeManagerPermissions] where TaskName = ?", strTaskName).Execute()
             If Lc_Rs.State Then
                 While Not Lc_Rs.EOF
-                    ' TaskName is written from Bf09OZ, which the where clause makes equal to the
+                    ' TaskName is written from strTaskName, which the where clause makes equal to the
                     ' source value. Each row is inserted on its own with no transaction, so an
                     ' error partway keeps the rows already copied. Rows already in the target are
                     ' not checked, so a second call adds duplicates.
-                    CreateSqlCommand(Lc_Con1, "Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "tblRevokeManagerPermissions] ([TaskName],[Permissions]) values (?,?)", Bf09OZ, Lc_Rs("Permissions").value).Execute()
+                    CreateSqlCommand(Lc_Con1, "Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "tblRevokeManagerPermissions] ([TaskName],[Permissions]) values (?,?)", strTaskName, Lc_Rs("Permissions").value).Execute()
                     Lc_Rs.MoveNext()
                 End While
                 Lc_Rs.Close()
@@ -80,7 +80,7 @@ Partial Friend Class frmManagerExport
     End Sub
 
     ''' <summary>
-    ''' Copies the folder search ranges of task Bf09OZ into this run's table.
+    ''' Copies the folder search ranges of task strTaskName into this run's table.
     ''' </summary>
     Private Sub Add_RevokeFldrSearch()
 
@@ -105,12 +105,12 @@ Partial Friend Class frmManagerExport
 
         If Lc_Con.State And Lc_Con1.State Then
 
-            Lc_Rs = CreateSqlCommand(Lc_Con, "Select * from [" & Lc_SQLTabName & "tblRevokeManagerFolderSearch] where TaskName = ?", Bf09OZ).Execute()
+            Lc_Rs = CreateSqlCommand(Lc_Con, "Select * from [" & Lc_SQLTabName & "tblRevokeManagerFolderSearch] where TaskName = ?", strTaskName).Execute()
             If Lc_Rs.State Then
                 While Not Lc_Rs.EOF
                     ' Start and end strings are copied as a pair; a null in either one lands as an
                     ' empty string.
-                    CreateSqlCommand(Lc_Con1, "Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "tblRevokeManagerFolderSearch] ([TaskName],[SearchStartString],[SearchEndString]) values (?,?,?)", Bf09OZ, Lc_Rs("SearchStartString").value, Lc_Rs("SearchEndString").value).Execute()
+                    CreateSqlCommand(Lc_Con1, "Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "tblRevokeManagerFolderSearch] ([TaskName],[SearchStartString],[SearchEndString]) values (?,?,?)", strTaskName, Lc_Rs("SearchStartString").value, Lc_Rs("SearchEndString").value).Execute()
 
                     Lc_Rs.MoveNext()
                 End While
@@ -130,7 +130,7 @@ Partial Friend Class frmManagerExport
     End Sub
 
     ''' <summary>
-    ''' Copies the permissions to grant for task Bf09OZ into this run's table.
+    ''' Copies the permissions to grant for task strTaskName into this run's table.
     ''' </summary>
     Private Sub Add_ManagerPermissions()
 
@@ -156,10 +156,10 @@ Partial Friend Class frmManagerExport
 
         If Lc_Con.State And Lc_Con1.State Then
 
-            Lc_Rs = CreateSqlCommand(Lc_Con, "Select * from [" & Lc_SQLTabName & "tblManagerPermissions] where TaskName = ?", Bf09OZ).Execute()
+            Lc_Rs = CreateSqlCommand(Lc_Con, "Select * from [" & Lc_SQLTabName & "tblManagerPermissions] where TaskName = ?", strTaskName).Execute()
             If Lc_Rs.State Then
                 While Not Lc_Rs.EOF
-                    CreateSqlCommand(Lc_Con1, "Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "tblManagerPermissions] ([TaskName],[Permissions]) values (?,?)", Bf09OZ, Lc_Rs("Permissions").value).Execute()
+                    CreateSqlCommand(Lc_Con1, "Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "tblManagerPermissions] ([TaskName],[Permissions]) values (?,?)", strTaskName, Lc_Rs("Permissions").value).Execute()
                     Lc_Rs.MoveNext()
                 End While
                 Lc_Rs.Close()
@@ -178,7 +178,7 @@ Partial Friend Class frmManagerExport
     End Sub
 
     ''' <summary>
-    ''' Copies the orphaned SIDs to revoke for task Bf09OZ into this run's table.
+    ''' Copies the orphaned SIDs to revoke for task strTaskName into this run's table.
     ''' </summary>
     Private Sub Add_RevokeOrphanedSID()
 
@@ -203,10 +203,10 @@ Partial Friend Class frmManagerExport
 
         If Lc_Con.State And Lc_Con1.State Then
 
-            Lc_Rs = CreateSqlCommand(Lc_Con, "Select * from [" & Lc_SQLTabName & "tblRevokeManagerOrphanedSIDs] where TaskName = ?", Bf09OZ).Execute()
+            Lc_Rs = CreateSqlCommand(Lc_Con, "Select * from [" & Lc_SQLTabName & "tblRevokeManagerOrphanedSIDs] where TaskName = ?", strTaskName).Execute()
             If Lc_Rs.State Then
                 While Not Lc_Rs.EOF
-                    CreateSqlCommand(Lc_Con1, "Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "tblRevokeManagerOrphanedSIDs] ([TaskName],[SID]) values (?,?)", Bf09OZ, Lc_Rs("SID").value).Execute()
+                    CreateSqlCommand(Lc_Con1, "Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "tblRevokeManagerOrphanedSIDs] ([TaskName],[SID]) values (?,?)", strTaskName, Lc_Rs("SID").value).Execute()
                     Lc_Rs.MoveNext()
                 End While
                 Lc_Rs.Close()

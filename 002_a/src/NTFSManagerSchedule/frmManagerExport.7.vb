@@ -14,7 +14,7 @@ Partial Friend Class frmManagerExport
 
 #Region "Save Permission Audit Revoke Query loops"
     ''' <summary>
-    ''' Copies the revoke access-type names saved for task Bf09OZ into the working permissions
+    ''' Copies the revoke access-type names saved for task strTaskName into the working permissions
     ''' database.
     ''' </summary>
     Private Sub bo()
@@ -44,15 +44,15 @@ Partial Friend Class frmManagerExport
 
             ' Cursor type 0 and lock type 1 are the ADO forward-only and read-only settings, which
             ' suit rows that are read once, in order.
-            AdoRs.Open("Select * from [" & sTableName & "tblRevokeManagerAceTypes]" & " where TaskName = " & Quotes(Bf09OZ), Adoconn, 0, 1)
+            AdoRs.Open("Select * from [" & sTableName & "tblRevokeManagerAceTypes]" & " where TaskName = " & Quotes(strTaskName), Adoconn, 0, 1)
             If AdoRs.State Then
                 While Not AdoRs.EOF
                     ' This runs one insert per source row, and TaskName is always written as
-                    ' Bf09OZ. The target table name carries the SQL tables prefix and
+                    ' strTaskName. The target table name carries the SQL tables prefix and
                     ' Gstr_TableTimeStamp on both back ends. When the task has no saved rows,
                     ' nothing is inserted.
                     Adoconnauditinfo.Execute("Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "tblRevokeManagerAcetypes] ([TaskName],[Name])" & _
-                    " values (" & Quotes(Bf09OZ) & "," & (Quotes(AdoRs("Name").value)) & ")")
+                    " values (" & Quotes(strTaskName) & "," & (Quotes(AdoRs("Name").value)) & ")")
                     AdoRs.MoveNext()
                 End While
                 AdoRs.Close()
@@ -92,11 +92,11 @@ Partial Friend Class frmManagerExport
         End If
         If Adoconn.State And Adoconnauditinfo.State Then
 
-            AdoRs.Open("Select * from [" & strSettingsTableName & "tblManagerAceTypes]" & " where TaskName = " & Quotes(Bf09OZ), Adoconn, 0, 1)
+            AdoRs.Open("Select * from [" & strSettingsTableName & "tblManagerAceTypes]" & " where TaskName = " & Quotes(strTaskName), Adoconn, 0, 1)
             If AdoRs.State Then
                 While Not AdoRs.EOF
                     Adoconnauditinfo.Execute("Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "tblManagerAcetypes] ([TaskName],[Name])" & _
-                    " values (" & Quotes(Bf09OZ) & "," & (Quotes(AdoRs("Name").value)) & ")")
+                    " values (" & Quotes(strTaskName) & "," & (Quotes(AdoRs("Name").value)) & ")")
                     AdoRs.MoveNext()
                 End While
                 AdoRs.Close()
@@ -134,11 +134,11 @@ Partial Friend Class frmManagerExport
         End If
         If Adoconn.State And Adoconnauditinfo.State Then
 
-            AdoRs.Open("Select * from [" & strSettingsTableName & "tblManagerApplyontoOption]" & " where TaskName = " & Quotes(Bf09OZ), Adoconn, 0, 1)
+            AdoRs.Open("Select * from [" & strSettingsTableName & "tblManagerApplyontoOption]" & " where TaskName = " & Quotes(strTaskName), Adoconn, 0, 1)
             If AdoRs.State Then
                 While Not AdoRs.EOF
                     Adoconnauditinfo.Execute("Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "tblManagerApplyontoOption] ([TaskName],[Name],[Mode])" & _
-                    " values (" & Quotes(Bf09OZ) & "," & (Quotes(AdoRs("Name").value)) & "," & (Quotes(AdoRs("Mode").value)) & ")")
+                    " values (" & Quotes(strTaskName) & "," & (Quotes(AdoRs("Name").value)) & "," & (Quotes(AdoRs("Mode").value)) & ")")
                     AdoRs.MoveNext()
                 End While
                 AdoRs.Close()

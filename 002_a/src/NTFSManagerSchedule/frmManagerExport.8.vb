@@ -20,7 +20,7 @@ Partial Friend Class frmManagerExport
 
         Lobj_NTFSPermission = New NTFSManagerAnalyser.PermissionAnalyser()
         With ad
-            Lstr_TaskFolder = CStr(ac("Export Path").value & "\" & Me.Bf09OZ)
+            Lstr_TaskFolder = CStr(ac("Export Path").value & "\" & Me.strTaskName)
             ' MkDir raises an error when the task folder already exists. Err.Clear then drops it
             ' so no earlier error stays in Err.
             MkDir(Lstr_TaskFolder)
@@ -51,7 +51,7 @@ Partial Friend Class frmManagerExport
                 ' block to one TaskStatus.txt.
                 ValidatorInfo.OpenStream = New StreamWriter(.GStr_Path & "TaskStatus.txt", True)
                 InitTaskLog(.GStr_Path & "TaskStatus.txt", ValidatorInfo.OpenStream)
-                ValidatorInfo.OpenStream.WriteLine("Task Name: " & Me.Bf09OZ)
+                ValidatorInfo.OpenStream.WriteLine("Task Name: " & Me.strTaskName)
                 ValidatorInfo.TaskStartTime = DateTime.Now.ToLocalTime().ToString()
                 ValidatorInfo.OpenStream.WriteLine("Started at: " & ValidatorInfo.TaskStartTime)
                 ValidatorInfo.OpenStream.WriteLine()
@@ -166,7 +166,7 @@ Partial Friend Class frmManagerExport
             Me.Refresh()
             ' IIf evaluates both DbName and SingleSQLDbName. Only the one that matches
             ' BackEndDatabase is passed on.
-            Me.PrepareRevokeFolderPermissionsReportEx(ac("Report Name").Value, Me.Bf09OZ, IIf(BackEndDatabase = 0, ad.DbName("Permission Manager"), ad.SingleSQLDbName("Permission Manager")), ad.Gstr_TableTimeStamp, ac("Export").value)
+            Me.PrepareRevokeFolderPermissionsReportEx(ac("Report Name").Value, Me.strTaskName, IIf(BackEndDatabase = 0, ad.DbName("Permission Manager"), ad.SingleSQLDbName("Permission Manager")), ad.Gstr_TableTimeStamp, ac("Export").value)
             VrvXX.Increment()
             .GStr_Tab = Lobj_NTFSPermission.GetReportName(ac("Report Name").value)
             Lobj_NTFSPermission = Nothing
@@ -185,7 +185,7 @@ Partial Friend Class frmManagerExport
 
         Lobj_NTFSPermission = New NTFSManagerAnalyser.PermissionAnalyser()
         With ad
-            Lstr_TaskFolder = CStr(ac("Export Path").value & "\" & Me.Bf09OZ)
+            Lstr_TaskFolder = CStr(ac("Export Path").value & "\" & Me.strTaskName)
             MkDir(Lstr_TaskFolder)
             Err.Clear()
             .Gstr_ExportPath = Lstr_TaskFolder & "\" & Format(Today(), "yyyy-MM-dd") & " " & Replace(TimeOfDay, ":", ".")
@@ -211,7 +211,7 @@ Partial Friend Class frmManagerExport
                 ValidatorInfo = New ValidatorStreamInfo()
                 ValidatorInfo.OpenStream = New StreamWriter(.GStr_Path & "TaskStatus.txt", True)
                 InitTaskLog(.GStr_Path & "TaskStatus.txt", ValidatorInfo.OpenStream)
-                ValidatorInfo.OpenStream.WriteLine("Task Name: " & Me.Bf09OZ)
+                ValidatorInfo.OpenStream.WriteLine("Task Name: " & Me.strTaskName)
                 ValidatorInfo.TaskStartTime = DateTime.Now.ToLocalTime().ToString()
                 ValidatorInfo.OpenStream.WriteLine("Started at: " & ValidatorInfo.TaskStartTime)
                 ValidatorInfo.OpenStream.WriteLine()
@@ -298,7 +298,7 @@ Partial Friend Class frmManagerExport
             Me.txtStatus.Text = "Collecting permissions..."
             Me.Refresh()
 
-            Me.br(ac("Report Name").Value, Me.Bf09OZ, IIf(BackEndDatabase = 0, ad.DbName("Permission Manager"), ad.SingleSQLDbName("Permission Manager")), ad.Gstr_TableTimeStamp, ac("Export").value)
+            Me.br(ac("Report Name").Value, Me.strTaskName, IIf(BackEndDatabase = 0, ad.DbName("Permission Manager"), ad.SingleSQLDbName("Permission Manager")), ad.Gstr_TableTimeStamp, ac("Export").value)
             VrvXX.Increment()
             .GStr_Tab = Lobj_NTFSPermission.GetReportName(ac("Report Name").value)
             Lobj_NTFSPermission = Nothing

@@ -21,7 +21,7 @@ Partial Friend Class frmManagerExport
 
     ''' <summary>A task name was passed on the command line.</summary>
     Private Function TaskExists() As Boolean
-        Return Not String.IsNullOrEmpty(Trim(Bf09OZ))
+        Return Not String.IsNullOrEmpty(Trim(strTaskName))
     End Function
 
     ''' <summary>True when the query returns a row in the task database (Access file or SQL Server).</summary>
@@ -85,9 +85,9 @@ Partial Friend Class frmManagerExport
                 dtReport.Rows.Add(drReport)
                 objRs.MoveNext()
             Loop
-            ExportasCSVUsingdatatable(Bf09OZ, strExportPath, dtReport)
+            ExportasCSVUsingdatatable(strTaskName, strExportPath, dtReport)
         Catch ex As Exception
-            WriteToLogFile(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), Err.Number, ex.Message, "Schedule", "CreateReportFromSQLtoExcel", Bf09OZ)
+            WriteToLogFile(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), Err.Number, ex.Message, "Schedule", "CreateReportFromSQLtoExcel", strTaskName)
         Finally
             CloseRecordset(objRs)
             CloseConnection(objCn)

@@ -238,7 +238,7 @@ Partial Friend Class frmManagerExport
 		' to keep the task from running twice.
 		y = True
 
-		WriteToLogFile(NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), 0, "Schedule Start - " & Bf09OZ, "Schedule", "Activate", Nothing)
+		WriteToLogFile(NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), 0, "Schedule Start - " & strTaskName, "Schedule", "Activate", Nothing)
 
 		' The status boxes are read-only displays, so their text caret is hidden.
 		HideCaret(txtStatus.Handle.ToInt32)
@@ -249,9 +249,9 @@ Partial Friend Class frmManagerExport
 		If BackEndDatabase = 0 Then
 			' Both back ends compare in lower case, so the task name matches regardless of how it
 			' was typed.
-			ac.Open("Select * From tblManagerScheduledReports Where lcase(TaskName) = " & Quotes(LCase(Bf09OZ)), aa, 0, 1)
+			ac.Open("Select * From tblManagerScheduledReports Where lcase(TaskName) = " & Quotes(LCase(strTaskName)), aa, 0, 1)
 		Else
-			ac.Open("Select * From [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "InfotblManagerScheduledReports] Where LOWER(TaskName) = " & Quotes(LCase(Bf09OZ)), aa, 0, 1)
+			ac.Open("Select * From [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "InfotblManagerScheduledReports] Where LOWER(TaskName) = " & Quotes(LCase(strTaskName)), aa, 0, 1)
 		End If
 
 		ad = New NTFSManagerAnalyser.DataHandler
@@ -294,7 +294,7 @@ Partial Friend Class frmManagerExport
 		End Select
 		ad = Nothing
 
-		WriteToLogFile(NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), 0, "Schedule End - " & Bf09OZ, "Schedule", "Activate", Nothing)
+		WriteToLogFile(NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), 0, "Schedule End - " & strTaskName, "Schedule", "Activate", Nothing)
 		' Closing the window ends the unattended run.
 		Me.Close()
 	End Sub
