@@ -22,10 +22,10 @@ Partial Friend Class frmManagerExport
 
 #Region "Variables"
 
-    Dim y As Boolean
+    Dim blnInUse As Boolean
     Dim z As String
     Dim aa As Object
-    Dim ab As Boolean
+    Dim blnStartFlag As Boolean
     Dim ae As NTFSAuditorManager.DataHandler
     Dim ci5Zn As Short
     Dim IE2ylZ As Boolean
@@ -36,8 +36,8 @@ Partial Friend Class frmManagerExport
 
     Private Sub NTFSSecurityManagementSuiteSchedule_CheckDb(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 
-        y = False
-        ab = True
+        blnInUse = False
+        blnStartFlag = True
         ai = True
         ci5Zn = 0
 
@@ -48,7 +48,7 @@ Partial Friend Class frmManagerExport
         Text = "PelveraNTFSSecurityManagementSuite - Task Scheduler - " & strTaskName
 
         If Not TaskExists() Then
-            ab = False
+            blnStartFlag = False
             Exit Sub
         End If
 
@@ -59,20 +59,20 @@ Partial Friend Class frmManagerExport
 
         If Len(Dir(mGlob.CurrentPath("Schedules.XML"))) = 0 Then
             Call WriteToLogFile(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), 0, "Could not find the Schedule database information(XML).", "Schedule", "form_load", Nothing)
-            ab = False
+            blnStartFlag = False
             Exit Sub
         End If
 
         sDBType = FindTaskBackEndDB(mGlob.CurrentPath("Schedules.XML"), strTaskName, bIsRestore)
 
         If String.IsNullOrEmpty(sDBType) Then
-            ab = False
+            blnStartFlag = False
             Exit Sub
         End If
 
         If Len(Dir(System.IO.Path.Combine(mGlob.CurrentPath("Settings"), "SQLServerDetails.xml"))) = 0 Then
             Call WriteToLogFile(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), 0, "Could not find the Schedule database information(XML).", "Schedule", "form_load", Nothing)
-            ab = False
+            blnStartFlag = False
             Exit Sub
         End If
 
@@ -110,7 +110,7 @@ Partial Friend Class frmManagerExport
         If BackEndDatabase = 0 Then
             If Len(Dir(mGlob.CurrentPath("NTFSManagerInfo.src"), vbNormal)) = 0 Then
                 Call WriteToLogFile(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), 0, "Could not find the Schedule information database.", "Schedule", "form_load", Nothing)
-                ab = False
+                blnStartFlag = False
                 Exit Sub
             End If
         End If

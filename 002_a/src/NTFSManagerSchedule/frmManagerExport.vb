@@ -228,15 +228,15 @@ Partial Friend Class frmManagerExport
 		' after a failed grant, revoke or export.
 		On Error Resume Next
 		' quit if not supposed to be a scheduled task
-		If Not ab Then
+		If Not blnStartFlag Then
 			End
 		End If
 
 		' quit if this routine has already been run
-		If y Then Exit Sub
+		If blnInUse Then Exit Sub
 		' Activated fires every time the window regains focus, so this flag is set before any work
 		' to keep the task from running twice.
-		y = True
+		blnInUse = True
 
 		WriteToLogFile(NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), 0, "Schedule Start - " & strTaskName, "Schedule", "Activate", Nothing)
 
