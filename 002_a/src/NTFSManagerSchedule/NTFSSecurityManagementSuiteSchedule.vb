@@ -23,7 +23,7 @@ Partial Friend Class frmManagerExport
 #Region "Variables"
 
     Dim blnInUse As Boolean
-    Dim z As String
+    Dim strCheckType As String
     Dim aa As Object
     Dim blnStartFlag As Boolean
     Dim ae As NTFSAuditorManager.DataHandler
@@ -149,14 +149,14 @@ Partial Friend Class frmManagerExport
             End If
         End If
 
-        z = ac("TaskType").value
+        strCheckType = ac("TaskType").value
 
         ac.Close()
 
-        If z = "Grant Permissions" Then
+        If strCheckType = "Grant Permissions" Then
 
             Call GetManagerScheduledReportUserAndShareListSelectionProperties(strTaskName, mGlob.CurrentPath("NTFSManagerInfo.src"), ci5Zn, IE2ylZ, am)
-        ElseIf z = "Revoke Permissions" Then
+        ElseIf strCheckType = "Revoke Permissions" Then
 
             Call GetManagerScheduledReportUserAndShareListSelectionProperties(strTaskName, mGlob.CurrentPath("NTFSManagerInfo.src"), ci5Zn, IE2ylZ, am)
 

@@ -274,7 +274,7 @@ Partial Friend Class frmManagerExport
 
 		' A check type other than these two does no work, but start and end are still logged and
 		' the window still closes.
-		Select Case z
+		Select Case strCheckType
 			Case "Grant Permissions"
 				If BackEndDatabase = 1 Then
 					' The table stamp is 14 characters: an 8-digit date followed by a 6-digit
