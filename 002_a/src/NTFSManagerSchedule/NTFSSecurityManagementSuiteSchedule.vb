@@ -24,7 +24,7 @@ Partial Friend Class frmManagerExport
 
     Dim blnInUse As Boolean
     Dim strCheckType As String
-    Dim aa As Object
+    Dim objADOConnectionExport As Object
     Dim blnStartFlag As Boolean
     Dim ae As NTFSAuditorManager.DataHandler
     Dim ci5Zn As Short
@@ -136,22 +136,22 @@ Partial Friend Class frmManagerExport
         End If
 
         If BackEndDatabase = 0 Then
-            aa = vb.CreateObject("ADODB.Connection")
-            ac = vb.CreateObject("ADODB.Recordset")
-            aa.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src"))
-            ac.CursorLocation = 3
-            ac.Open("Select * from tblScheduleMain where lcase(TaskName) = " & Quotes(LCase(strTaskName)), aa, 2, 3)
+            objADOConnectionExport = vb.CreateObject("ADODB.Connection")
+            objADORecordsetExport = vb.CreateObject("ADODB.Recordset")
+            objADOConnectionExport.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src"))
+            objADORecordsetExport.CursorLocation = 3
+            objADORecordsetExport.Open("Select * from tblScheduleMain where lcase(TaskName) = " & Quotes(LCase(strTaskName)), objADOConnectionExport, 2, 3)
         Else
-            If OpenDBConnectionEx(aa, ADConnectionManager.GetSQLDBName) = True Then
-                Call OpenRecordsetEx_WithLocation(aa, ac, "Select * from [" & ADConnectionManager.GetSQLTablesName & "InfotblScheduleMain] where LOWER(TaskName) = " & Quotes(LCase(strTaskName)), CursorLocationEnum.adUseClient)
+            If OpenDBConnectionEx(objADOConnectionExport, ADConnectionManager.GetSQLDBName) = True Then
+                Call OpenRecordsetEx_WithLocation(objADOConnectionExport, objADORecordsetExport, "Select * from [" & ADConnectionManager.GetSQLTablesName & "InfotblScheduleMain] where LOWER(TaskName) = " & Quotes(LCase(strTaskName)), CursorLocationEnum.adUseClient)
             Else
                 End
             End If
         End If
 
-        strCheckType = ac("TaskType").value
+        strCheckType = objADORecordsetExport("TaskType").value
 
-        ac.Close()
+        objADORecordsetExport.Close()
 
         If strCheckType = "Grant Permissions" Then
 
@@ -165,12 +165,12 @@ Partial Friend Class frmManagerExport
         If ci5Zn = 0 Then
 
             If BackEndDatabase = 0 Then
-                ac.Open("Select * From tblSchedules Where lcase(TaskName) = " & Quotes(LCase(strTaskName)), aa, 2, 3)
+                objADORecordsetExport.Open("Select * From tblSchedules Where lcase(TaskName) = " & Quotes(LCase(strTaskName)), objADOConnectionExport, 2, 3)
             Else
-                Call OpenRecordsetEx_WithLocation(aa, ac, "Select * From [" & ADConnectionManager.GetSQLTablesName & "InfotblSchedules] Where LOWER(TaskName) = " & Quotes(LCase(strTaskName)), CursorLocationEnum.adUseClient)
+                Call OpenRecordsetEx_WithLocation(objADOConnectionExport, objADORecordsetExport, "Select * From [" & ADConnectionManager.GetSQLTablesName & "InfotblSchedules] Where LOWER(TaskName) = " & Quotes(LCase(strTaskName)), CursorLocationEnum.adUseClient)
             End If
 
-            If ac.EOF Then
+            If objADORecordsetExport.EOF Then
                 NTFSSecurityManagementSuiteSchedule_UnloadForm(Me, New FormClosedEventArgs(CloseReason.UserClosing))
                 End
             End If
@@ -178,9 +178,9 @@ Partial Friend Class frmManagerExport
             VrvXX = New FennodexProgressControl
 
             VrvXX.Initialize()
-            VrvXX.Maximum = ac.recordcount * 2
+            VrvXX.Maximum = objADORecordsetExport.recordcount * 2
 
-            ac.Close()
+            objADORecordsetExport.Close()
 
 
             txtStatus.Visible = False
@@ -217,8 +217,8 @@ Partial Friend Class frmManagerExport
 
     Private Sub NTFSSecurityManagementSuiteSchedule_UnloadForm(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
 
-        CloseRecordset(ac, True)
-        CloseConnection(aa)
+        CloseRecordset(objADORecordsetExport, True)
+        CloseConnection(objADOConnectionExport)
 
     End Sub
 

@@ -4,7 +4,7 @@ Namespace NTFSManagerSchedule
 Partial Friend Class frmManagerExport
     Inherits System.Windows.Forms.Form
 
-    Private ac As Object
+    Private objADORecordsetExport As Object
 
     ''' <summary>
     ''' Copies the folder-level revoke options of task strTaskName from the settings source into the
@@ -39,9 +39,9 @@ Partial Friend Class frmManagerExport
         Else
             isConnectionOpenedSource = OpenDBConnectionEx(objmun, ADConnectionManager.GetSQLDBName)
             isConnectionOpenedNTFSAudit = OpenDBConnectionEx(objSecond, ad.SingleSQLDbName("Permission Manager"))
-            ' On SQL Server the source is also filtered by ReportID taken from ac("Report Name"),
+            ' On SQL Server the source is also filtered by ReportID taken from objADORecordsetExport("Report Name"),
             ' so only rows for that report are copied.
-            isRecordSetOpenedSource = OpenRecordsetEx(objmun, rsSource, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & "InfotblRevokeManagerFolderLevels] WHERE TaskName = " & Quotes(Me.strTaskName) & " AND ReportID = " & Quotes(Me.ac("Report Name").value))
+            isRecordSetOpenedSource = OpenRecordsetEx(objmun, rsSource, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & "InfotblRevokeManagerFolderLevels] WHERE TaskName = " & Quotes(Me.strTaskName) & " AND ReportID = " & Quotes(Me.objADORecordsetExport("Report Name").value))
             ' Gstr_TableTimeStamp is part of the destination table name, so each value of it
             ' addresses a separate table.
             isRecordSetOpenedDestination = OpenRecordsetEx(objSecond, rsDestination, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & ad.Gstr_TableTimeStamp & "tblRevokeManagerFolderLevels] WHERE 1=2")

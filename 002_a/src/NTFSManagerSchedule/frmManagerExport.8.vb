@@ -20,7 +20,7 @@ Partial Friend Class frmManagerExport
 
         Lobj_NTFSPermission = New NTFSManagerAnalyser.PermissionAnalyser()
         With ad
-            Lstr_TaskFolder = CStr(ac("Export Path").value & "\" & Me.strTaskName)
+            Lstr_TaskFolder = CStr(objADORecordsetExport("Export Path").value & "\" & Me.strTaskName)
             ' MkDir raises an error when the task folder already exists. Err.Clear then drops it
             ' so no earlier error stays in Err.
             MkDir(Lstr_TaskFolder)
@@ -32,19 +32,19 @@ Partial Friend Class frmManagerExport
             If Directory.Exists(.Gstr_ExportPath) = False Then
                 Directory.CreateDirectory(.Gstr_ExportPath)
             End If
-            ' Every record of ac is one report. All reports in a run share the dated folder set
+            ' Every record of objADORecordsetExport is one report. All reports in a run share the dated folder set
             ' above.
-            While Not ac.EOF
+            While Not objADORecordsetExport.EOF
                 Lobj_NTFSPermission.GObj_DataHandler = ad
                 ADConnectionManager.BackEndDatabase = BackEndDatabase
                 ADConnectionManager.SQLServerName = SQLServerName
                 ADConnectionManager.SQLServerUserName = SQLServerUserName
                 ADConnectionManager.SQLServerUserPassword = SQLServerUserPassword
                 ADConnectionManager.CurrentAuthMode = CurrentAuthMode
-                .GStr_FileName = Lobj_NTFSPermission.GetReportName(ac("Report Name").value)
+                .GStr_FileName = Lobj_NTFSPermission.GetReportName(objADORecordsetExport("Report Name").value)
                 Lobj_NTFSPermission = Nothing
                 .GStr_Path = .Gstr_ExportPath & "\"
-                .Gstr_ExportFormat = ac("Export Format").value
+                .Gstr_ExportFormat = objADORecordsetExport("Export Format").value
 
                 ValidatorInfo = New ValidatorStreamInfo()
                 ' The writer opens in append mode, so every report in the same folder adds its
@@ -67,7 +67,7 @@ Partial Friend Class frmManagerExport
                 ValidatorInfo.OpenStream.Flush()
                 ValidatorInfo.OpenStream.Close()
 
-                ac.MoveNext()
+                objADORecordsetExport.MoveNext()
 
             End While
             ' Deletes the .dat files from the export folder after all reports are done. If nothing
@@ -166,9 +166,9 @@ Partial Friend Class frmManagerExport
             Me.Refresh()
             ' IIf evaluates both DbName and SingleSQLDbName. Only the one that matches
             ' BackEndDatabase is passed on.
-            Me.PrepareRevokeFolderPermissionsReportEx(ac("Report Name").Value, Me.strTaskName, IIf(BackEndDatabase = 0, ad.DbName("Permission Manager"), ad.SingleSQLDbName("Permission Manager")), ad.Gstr_TableTimeStamp, ac("Export").value)
+            Me.PrepareRevokeFolderPermissionsReportEx(objADORecordsetExport("Report Name").Value, Me.strTaskName, IIf(BackEndDatabase = 0, ad.DbName("Permission Manager"), ad.SingleSQLDbName("Permission Manager")), ad.Gstr_TableTimeStamp, objADORecordsetExport("Export").value)
             VrvXX.Increment()
-            .GStr_Tab = Lobj_NTFSPermission.GetReportName(ac("Report Name").value)
+            .GStr_Tab = Lobj_NTFSPermission.GetReportName(objADORecordsetExport("Report Name").value)
             Lobj_NTFSPermission = Nothing
 
         End With
@@ -185,7 +185,7 @@ Partial Friend Class frmManagerExport
 
         Lobj_NTFSPermission = New NTFSManagerAnalyser.PermissionAnalyser()
         With ad
-            Lstr_TaskFolder = CStr(ac("Export Path").value & "\" & Me.strTaskName)
+            Lstr_TaskFolder = CStr(objADORecordsetExport("Export Path").value & "\" & Me.strTaskName)
             MkDir(Lstr_TaskFolder)
             Err.Clear()
             .Gstr_ExportPath = Lstr_TaskFolder & "\" & Format(Today(), "yyyy-MM-dd") & " " & Replace(TimeOfDay, ":", ".")
@@ -196,17 +196,17 @@ Partial Friend Class frmManagerExport
             If Directory.Exists(.Gstr_ExportPath) = False Then
                 Directory.CreateDirectory(.Gstr_ExportPath)
             End If
-            While Not ac.EOF
+            While Not objADORecordsetExport.EOF
                 Lobj_NTFSPermission.GObj_DataHandler = ad
                 ADConnectionManager.BackEndDatabase = BackEndDatabase
                 ADConnectionManager.SQLServerName = SQLServerName
                 ADConnectionManager.SQLServerUserName = SQLServerUserName
                 ADConnectionManager.SQLServerUserPassword = SQLServerUserPassword
                 ADConnectionManager.CurrentAuthMode = CurrentAuthMode
-                .GStr_FileName = Lobj_NTFSPermission.GetReportName(ac("Report Name").value)
+                .GStr_FileName = Lobj_NTFSPermission.GetReportName(objADORecordsetExport("Report Name").value)
                 Lobj_NTFSPermission = Nothing
                 .GStr_Path = .Gstr_ExportPath & "\"
-                .Gstr_ExportFormat = ac("Export Format").value
+                .Gstr_ExportFormat = objADORecordsetExport("Export Format").value
 
                 ValidatorInfo = New ValidatorStreamInfo()
                 ValidatorInfo.OpenStream = New StreamWriter(.GStr_Path & "TaskStatus.txt", True)
@@ -226,7 +226,7 @@ Partial Friend Class frmManagerExport
                 ValidatorInfo.OpenStream.Flush()
                 ValidatorInfo.OpenStream.Close()
 
-                ac.MoveNext()
+                objADORecordsetExport.MoveNext()
 
             End While
             Kill(.GStr_Path + "*.dat")
@@ -298,9 +298,9 @@ Partial Friend Class frmManagerExport
             Me.txtStatus.Text = "Collecting permissions..."
             Me.Refresh()
 
-            Me.br(ac("Report Name").Value, Me.strTaskName, IIf(BackEndDatabase = 0, ad.DbName("Permission Manager"), ad.SingleSQLDbName("Permission Manager")), ad.Gstr_TableTimeStamp, ac("Export").value)
+            Me.br(objADORecordsetExport("Report Name").Value, Me.strTaskName, IIf(BackEndDatabase = 0, ad.DbName("Permission Manager"), ad.SingleSQLDbName("Permission Manager")), ad.Gstr_TableTimeStamp, objADORecordsetExport("Export").value)
             VrvXX.Increment()
-            .GStr_Tab = Lobj_NTFSPermission.GetReportName(ac("Report Name").value)
+            .GStr_Tab = Lobj_NTFSPermission.GetReportName(objADORecordsetExport("Report Name").value)
             Lobj_NTFSPermission = Nothing
 
         End With

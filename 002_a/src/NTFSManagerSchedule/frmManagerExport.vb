@@ -249,9 +249,9 @@ Partial Friend Class frmManagerExport
 		If BackEndDatabase = 0 Then
 			' Both back ends compare in lower case, so the task name matches regardless of how it
 			' was typed.
-			ac.Open("Select * From tblManagerScheduledReports Where lcase(TaskName) = " & Quotes(LCase(strTaskName)), aa, 0, 1)
+			objADORecordsetExport.Open("Select * From tblManagerScheduledReports Where lcase(TaskName) = " & Quotes(LCase(strTaskName)), objADOConnectionExport, 0, 1)
 		Else
-			ac.Open("Select * From [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "InfotblManagerScheduledReports] Where LOWER(TaskName) = " & Quotes(LCase(strTaskName)), aa, 0, 1)
+			objADORecordsetExport.Open("Select * From [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "InfotblManagerScheduledReports] Where LOWER(TaskName) = " & Quotes(LCase(strTaskName)), objADOConnectionExport, 0, 1)
 		End If
 
 		ad = New NTFSManagerAnalyser.DataHandler
