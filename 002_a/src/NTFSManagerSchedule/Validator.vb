@@ -79,10 +79,10 @@ Partial Class frmManagerExport
             PrepareApplyonto(scheduleName, scheduleGroup, scheduleKey, applyOnto, applyImmediate, settingsSource)
             PrepareApplyRules(scheduleName, scheduleGroup, scheduleKey, resetAll, resetExisting, addWithExisting, removeChildExplicit, includeDescendants, allowInheritance, copyInheritance, removeInheritance, settingsSource)
             analyser = New NTFSManagerAnalyser.PermissionAnalyser
-            analyser.GObj_DataHandler = ad
-            ' ad must already be set: if it is Nothing, this line raises and the handler logs it.
+            analyser.GObj_DataHandler = objExport
+            ' objExport must already be set: if it is Nothing, this line raises and the handler logs it.
             ' A schedule named Nightly gives the tab "Reports-Nightly".
-            ad.GStr_Tab = "Reports-" & scheduleName
+            objExport.GStr_Tab = "Reports-" & scheduleName
             ' These are set on the type rather than on an instance, so they carry over to anything
             ' else in the process that uses ADConnectionManager. They must be set before Collect
             ' runs.
@@ -93,8 +93,8 @@ Partial Class frmManagerExport
             NTFSSecurityManagementSuiteCommon.ADConnectionManager.CurrentAuthMode = i.CurrentAuthMode
             ' Only XLS is changed, case-insensitively, to XLSX; every other format passes through
             ' unchanged.
-            If Not String.Equals(ad.Gstr_ExportFormat, "XLS", StringComparison.InvariantCultureIgnoreCase) Then
-                exportFormat = ad.Gstr_ExportFormat
+            If Not String.Equals(objExport.Gstr_ExportFormat, "XLS", StringComparison.InvariantCultureIgnoreCase) Then
+                exportFormat = objExport.Gstr_ExportFormat
             Else
                 exportFormat = "XLSX"
             End If

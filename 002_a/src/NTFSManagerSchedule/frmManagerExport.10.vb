@@ -25,10 +25,10 @@ Partial Friend Class frmManagerExport
         'Code to open the connection and record set to the Program database
         If i.BackEndDatabase = 0 Then
             lcon_bl.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src", True))
-            lcon_bl_bm.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & ad.DbName("Permission Manager"))
+            lcon_bl_bm.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objExport.DbName("Permission Manager"))
         Else
             mGlob.OpenDBConnectionEx(lcon_bl, ADConnectionManager.GetSQLDBName)
-            mGlob.OpenDBConnectionEx(lcon_bl_bm, ad.SingleSQLDbName("Permission Manager"))
+            mGlob.OpenDBConnectionEx(lcon_bl_bm, objExport.SingleSQLDbName("Permission Manager"))
             ltablename = ADConnectionManager.GetSQLTablesName + "Info"
         End If
         ' Rows are copied only when both connections report open. State is a number here, so And
@@ -41,7 +41,7 @@ Partial Friend Class frmManagerExport
                 Do While Not lrst.EOF
                     ' The target name always carries the prefix and the table time stamp, whatever
                     ' the backend. Each source row gives exactly one insert.
-                    lcon_bl_bm.Execute("Insert into [" & ADConnectionManager.GetSQLTablesName & ad.Gstr_TableTimeStamp & "tblReplaceAceTypes] ([TaskName],[Name]) values (" & mGlob.Quotes(strTaskName) & "," & mGlob.Quotes(lrst("Name").value) & ")")
+                    lcon_bl_bm.Execute("Insert into [" & ADConnectionManager.GetSQLTablesName & objExport.Gstr_TableTimeStamp & "tblReplaceAceTypes] ([TaskName],[Name]) values (" & mGlob.Quotes(strTaskName) & "," & mGlob.Quotes(lrst("Name").value) & ")")
                     lrst.MoveNext
                 Loop
                 lrst.Close()
@@ -71,17 +71,17 @@ Partial Friend Class frmManagerExport
         'Code to open the connection and record set to the Program database
         If i.BackEndDatabase = 0 Then
             lcon_bl.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src", True))
-            lcon_bl_bm.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & ad.DbName("Permission Manager"))
+            lcon_bl_bm.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objExport.DbName("Permission Manager"))
         Else
             mGlob.OpenDBConnectionEx(lcon_bl, ADConnectionManager.GetSQLDBName)
-            mGlob.OpenDBConnectionEx(lcon_bl_bm, ad.SingleSQLDbName("Permission Manager"))
+            mGlob.OpenDBConnectionEx(lcon_bl_bm, objExport.SingleSQLDbName("Permission Manager"))
             ltablename = ADConnectionManager.GetSQLTablesName + "Info"
         End If
         If lcon_bl.State And lcon_bl_bm.State Then
             lrst.Open("Select * from [" & ltablename & "tblManagerReplaceApplyontoOption] where TaskName = " & mGlob.Quotes(strTaskName), lcon_bl, 0, 1)
             If lrst.State Then
                 Do While Not lrst.EOF
-                    lcon_bl_bm.Execute("Insert into [" & ADConnectionManager.GetSQLTablesName & ad.Gstr_TableTimeStamp & "tblReplaceApplyontoOption] ([TaskName],[Name],[Mode]) values (" & mGlob.Quotes(strTaskName) & "," & mGlob.Quotes(lrst("Name").value) & "," & mGlob.Quotes(lrst("Mode").value) & ")")
+                    lcon_bl_bm.Execute("Insert into [" & ADConnectionManager.GetSQLTablesName & objExport.Gstr_TableTimeStamp & "tblReplaceApplyontoOption] ([TaskName],[Name],[Mode]) values (" & mGlob.Quotes(strTaskName) & "," & mGlob.Quotes(lrst("Name").value) & "," & mGlob.Quotes(lrst("Mode").value) & ")")
                     lrst.MoveNext
                 Loop
                 lrst.Close()
@@ -110,17 +110,17 @@ Partial Friend Class frmManagerExport
         'Code to open the connection and record set to the Program database
         If i.BackEndDatabase = 0 Then
             lcon_bl.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src", True))
-            lcon_bl_bm.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & ad.DbName("Permission Manager"))
+            lcon_bl_bm.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objExport.DbName("Permission Manager"))
         Else
             mGlob.OpenDBConnectionEx(lcon_bl, ADConnectionManager.GetSQLDBName)
-            mGlob.OpenDBConnectionEx(lcon_bl_bm, ad.SingleSQLDbName("Permission Manager"))
+            mGlob.OpenDBConnectionEx(lcon_bl_bm, objExport.SingleSQLDbName("Permission Manager"))
             ltablename = ADConnectionManager.GetSQLTablesName + "Info"
         End If
         If lcon_bl.State And lcon_bl_bm.State Then
             lrst.Open("Select * from [" & ltablename & "tblManagerReplaceSelectedEntries] where TaskName = " & mGlob.Quotes(strTaskName), lcon_bl, 0, 1)
             If lrst.State Then
                 Do While Not lrst.EOF
-                    lcon_bl_bm.Execute("Insert into [" & ADConnectionManager.GetSQLTablesName & ad.Gstr_TableTimeStamp & "tblReplaceSelectedEntries] ([TaskName],[User Name],[Share Path],[Old Permissions]) values (" & mGlob.Quotes(strTaskName) & "," & mGlob.Quotes(lrst("User Name").value) & "," & mGlob.Quotes(lrst("Share Path").value) & "," & mGlob.Quotes(lrst("Old Permissions").value) & ")")
+                    lcon_bl_bm.Execute("Insert into [" & ADConnectionManager.GetSQLTablesName & objExport.Gstr_TableTimeStamp & "tblReplaceSelectedEntries] ([TaskName],[User Name],[Share Path],[Old Permissions]) values (" & mGlob.Quotes(strTaskName) & "," & mGlob.Quotes(lrst("User Name").value) & "," & mGlob.Quotes(lrst("Share Path").value) & "," & mGlob.Quotes(lrst("Old Permissions").value) & ")")
                     lrst.MoveNext
                 Loop
                 lrst.Close()

@@ -7,7 +7,7 @@ Imports NTFSSecurityManagementSuiteCommon
 Namespace NTFSManagerSchedule
 Partial Friend Class frmManagerExport
     Inherits System.Windows.Forms.Form
-    Dim ad As Object
+    Dim objExport As Object
     ''' <summary>
     ''' Task name whose rows are copied; both methods filter the source table by it.
     ''' </summary>
@@ -35,10 +35,10 @@ Partial Friend Class frmManagerExport
         Dim locinforecOpen As Boolean = False
         ' The source is the saved settings store and the target is the task's working database. On
         ' SQL Server the source table carries an "Info" prefix and the target table the timestamp
-        ' prefix from ad.
+        ' prefix from objExport.
         If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             RetValS = OpenConnection(DBObjSS, mGlob.CurrentPath("NTFSManagerInfo.src", True))
-            RetValIN = OpenConnection(DBObjIN, ad.DbName("Permission Manager"))
+            RetValIN = OpenConnection(DBObjIN, objExport.DbName("Permission Manager"))
             ' The source is read once from start to end, so a forward-only, read-only cursor is
             ' enough.
             locssrecOpen = OpenRecordSet(tmpRsFSIN, "SELECT * FROM [tblRevokeManagerSharedFoldersList] WHERE TaskName = " & Quotes(strTaskName) & "", DBObjSS, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
@@ -47,9 +47,9 @@ Partial Friend Class frmManagerExport
             locinforecOpen = OpenRecordSet(tmpRsFSSS, "SELECT * FROM [tblRevokeManagerSharedFoldersList] WHERE 1=2", DBObjIN, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic, mGlob.CursorLocationEnum.adUseServer)
         Else
             RetValS = OpenDBConnectionEx(DBObjSS, ADConnectionManager.GetSQLDBName)
-            RetValIN = OpenDBConnectionEx(DBObjIN, ad.SingleSQLDbName("Permission Manager"))
+            RetValIN = OpenDBConnectionEx(DBObjIN, objExport.SingleSQLDbName("Permission Manager"))
             locssrecOpen = OpenRecordsetEx(DBObjSS, tmpRsFSIN, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & "InfotblRevokeManagerSharedFoldersList] WHERE TaskName = " & Quotes(strTaskName) & "")
-            locinforecOpen = OpenRecordsetEx(DBObjIN, tmpRsFSSS, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & ad.Gstr_TableTimeStamp & "tblRevokeManagerSharedFoldersList] WHERE 1=2")
+            locinforecOpen = OpenRecordsetEx(DBObjIN, tmpRsFSSS, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & objExport.Gstr_TableTimeStamp & "tblRevokeManagerSharedFoldersList] WHERE 1=2")
         End If
         ' Each step runs only if every earlier open succeeded; a failure at any level copies
         ' nothing.
@@ -158,15 +158,15 @@ Partial Friend Class frmManagerExport
         Dim locinforecOpen As Boolean = False
         If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             RetValS = OpenConnection(DBObjSS, mGlob.CurrentPath("NTFSManagerInfo.src", True))
-            RetValIN = OpenConnection(DBObjIN, ad.DbName("Permission Manager"))
+            RetValIN = OpenConnection(DBObjIN, objExport.DbName("Permission Manager"))
             locssrecOpen = OpenRecordSet(tmpRsFSIN, "SELECT * FROM [tblRevokeManageroptions] WHERE TaskName = " & Quotes(strTaskName) & "", DBObjSS, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
             ' Empty recordset used only to append rows, as with WHERE 1=2 in xAYKJZ.
             locinforecOpen = OpenRecordSet(tmpRsFSSS, "SELECT * FROM [tblRevokeManageroptions] WHERE 1=2", DBObjIN, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic, mGlob.CursorLocationEnum.adUseServer)
         Else
             RetValS = OpenDBConnectionEx(DBObjSS, ADConnectionManager.GetSQLDBName)
-            RetValIN = OpenDBConnectionEx(DBObjIN, ad.SingleSQLDbName("Permission Manager"))
+            RetValIN = OpenDBConnectionEx(DBObjIN, objExport.SingleSQLDbName("Permission Manager"))
             locssrecOpen = OpenRecordsetEx(DBObjSS, tmpRsFSIN, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & "InfotblRevokeManageroptions] WHERE TaskName = " & Quotes(strTaskName) & "")
-            locinforecOpen = OpenRecordsetEx(DBObjIN, tmpRsFSSS, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & ad.Gstr_TableTimeStamp & "tblRevokeManageroptions] WHERE 1=2")
+            locinforecOpen = OpenRecordsetEx(DBObjIN, tmpRsFSSS, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & objExport.Gstr_TableTimeStamp & "tblRevokeManageroptions] WHERE 1=2")
         End If
         If RetValS Then '#1
             If RetValIN Then '#2

@@ -29,7 +29,7 @@ Partial Friend Class frmManagerExport
         ' throughout.
         If BackEndDatabase = 0 Then
             isConnectionOpenedSource = OpenConnection(objmun, mGlob.CurrentPath("NTFSManagerInfo.src", True))
-            isConnectionOpenedNTFSAudit = OpenConnection(objSecond, ad.DbName("Permission Manager"))
+            isConnectionOpenedNTFSAudit = OpenConnection(objSecond, objExport.DbName("Permission Manager"))
             ' The source cursor is forward-only and read-only because rows are only read once in
             ' order.
             isRecordSetOpenedSource = OpenRecordSet(rsSource, "SELECT * FROM [tblRevokeManagerFolderLevels] WHERE TaskName = " & Quotes(Me.strTaskName), objmun, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient)
@@ -38,13 +38,13 @@ Partial Friend Class frmManagerExport
             isRecordSetOpenedDestination = OpenRecordSet(rsDestination, "SELECT * FROM [tblRevokeManagerFolderLevels] WHERE 1=2", objSecond, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic, CursorLocationEnum.adUseServer)
         Else
             isConnectionOpenedSource = OpenDBConnectionEx(objmun, ADConnectionManager.GetSQLDBName)
-            isConnectionOpenedNTFSAudit = OpenDBConnectionEx(objSecond, ad.SingleSQLDbName("Permission Manager"))
+            isConnectionOpenedNTFSAudit = OpenDBConnectionEx(objSecond, objExport.SingleSQLDbName("Permission Manager"))
             ' On SQL Server the source is also filtered by ReportID taken from objADORecordsetExport("Report Name"),
             ' so only rows for that report are copied.
             isRecordSetOpenedSource = OpenRecordsetEx(objmun, rsSource, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & "InfotblRevokeManagerFolderLevels] WHERE TaskName = " & Quotes(Me.strTaskName) & " AND ReportID = " & Quotes(Me.objADORecordsetExport("Report Name").value))
             ' Gstr_TableTimeStamp is part of the destination table name, so each value of it
             ' addresses a separate table.
-            isRecordSetOpenedDestination = OpenRecordsetEx(objSecond, rsDestination, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & ad.Gstr_TableTimeStamp & "tblRevokeManagerFolderLevels] WHERE 1=2")
+            isRecordSetOpenedDestination = OpenRecordsetEx(objSecond, rsDestination, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & objExport.Gstr_TableTimeStamp & "tblRevokeManagerFolderLevels] WHERE 1=2")
         End If
 
         If isConnectionOpenedSource = True Then
@@ -142,17 +142,17 @@ Partial Friend Class frmManagerExport
         Dim isRecordSetOpenedDestination As Boolean = False
         If BackEndDatabase = 0 Then
             isConnectionOpenedSource = OpenConnection(objmun, mGlob.CurrentPath("NTFSManagerInfo.src", True))
-            isConnectionOpenedNTFSAudit = OpenConnection(objSecond, ad.DbName("Permission Manager"))
+            isConnectionOpenedNTFSAudit = OpenConnection(objSecond, objExport.DbName("Permission Manager"))
             isRecordSetOpenedSource = OpenRecordSet(rsSource, "SELECT * FROM [tblManagerSharedFoldersList] WHERE TaskName = " & Quotes(Me.strTaskName), objmun, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient)
             isRecordSetOpenedDestination = OpenRecordSet(rsDestination, "SELECT * FROM [tblManagerSharedFoldersList] WHERE 1=2", objSecond, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic, CursorLocationEnum.adUseServer)
         Else
             isConnectionOpenedSource = OpenDBConnectionEx(objmun, ADConnectionManager.GetSQLDBName)
-            isConnectionOpenedNTFSAudit = OpenDBConnectionEx(objSecond, ad.SingleSQLDbName("Permission Manager"))
+            isConnectionOpenedNTFSAudit = OpenDBConnectionEx(objSecond, objExport.SingleSQLDbName("Permission Manager"))
             ' On SQL Server the source is InfotblGrantSharedFoldersList, filtered by task name
             ' only, so it must expose the same seven columns copied below.
             isRecordSetOpenedSource = OpenRecordsetEx(objmun, rsSource, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & "InfotblGrantSharedFoldersList] WHERE TaskName = " & Quotes(Me.strTaskName))
             ' WHERE 1=2 yields an empty destination recordset used only to append rows.
-            isRecordSetOpenedDestination = OpenRecordsetEx(objSecond, rsDestination, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & ad.Gstr_TableTimeStamp & "tblManagerSharedFoldersList] WHERE 1=2")
+            isRecordSetOpenedDestination = OpenRecordsetEx(objSecond, rsDestination, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & objExport.Gstr_TableTimeStamp & "tblManagerSharedFoldersList] WHERE 1=2")
         End If
 
         If isConnectionOpenedSource = True Then

@@ -27,7 +27,7 @@ Partial Friend Class frmManagerExport
         ' A BackEndDatabase of 0 selects the Access files; any other value selects SQL Server.
         If BackEndDatabase = 0 Then
             FoundConnection = OpenConnection(SecuritySuiteDbconn, mGlob.CurrentPath("NTFSManagerInfo.src", True))
-            foundConnection3 = OpenConnection(rsOptions, ad.DbName("Permission Manager"))
+            foundConnection3 = OpenConnection(rsOptions, objExport.DbName("Permission Manager"))
 
             FoundRecordSet = OpenRecordSet(CurrRecordSet, "SELECT * FROM [tblManagerSelectedApplyRules]" & " WHERE TaskName = " & Quotes(strTaskName), SecuritySuiteDbconn, mGlob.CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
             ' WHERE 1=2 returns no rows. It opens the target table's schema so that AddNew and
@@ -36,14 +36,14 @@ Partial Friend Class frmManagerExport
 
         Else
             FoundConnection = OpenDBConnectionEx(SecuritySuiteDbconn, ADConnectionManager.GetSQLDBName())
-            foundConnection3 = OpenDBConnectionEx(rsOptions, ad.SingleSQLDbName("Permission Manager"))
+            foundConnection3 = OpenDBConnectionEx(rsOptions, objExport.SingleSQLDbName("Permission Manager"))
 
 
             ' On SQL Server the source table carries the tables prefix plus "Info", while the
             ' target below carries the prefix plus the time-stamp part.
             FoundRecordSet = OpenRecordsetEx(SecuritySuiteDbconn, CurrRecordSet, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName() & "InfotblManagerSelectedApplyRules]" & " WHERE TaskName = " & Quotes(strTaskName) & " ")
 
-            FoundRecordSet3 = OpenRecordsetEx(rsOptions, nRecordEffected, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "tblManagerSelectedApplyRules]" & " WHERE 1=2")
+            FoundRecordSet3 = OpenRecordsetEx(rsOptions, nRecordEffected, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName() & objExport.Gstr_TableTimeStamp & "tblManagerSelectedApplyRules]" & " WHERE 1=2")
 
         End If
 
@@ -173,10 +173,10 @@ Partial Friend Class frmManagerExport
 
         If BackEndDatabase = 0 Then
             DbConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src", True))
-            DbPermissionConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & ad.DbName("Permission Manager"))
+            DbPermissionConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objExport.DbName("Permission Manager"))
         Else
             OpenDBConnectionEx(DbConn, ADConnectionManager.GetSQLDBName())
-            OpenDBConnectionEx(DbPermissionConn, ad.SingleSQLDbName("Permission Manager"))
+            OpenDBConnectionEx(DbPermissionConn, objExport.SingleSQLDbName("Permission Manager"))
             tableName = ADConnectionManager.GetSQLTablesName() & "Info"
         End If
 
@@ -190,7 +190,7 @@ Partial Friend Class frmManagerExport
                 While Not (oRecordset.EOF)
                     ' The target name is built from the SQL tables prefix and time stamp for both
                     ' back ends.
-                    InsertAccountRow(DbPermissionConn, ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "tblRevokeManagerAccountsList", oRecordset("ReportID").value, oRecordset("ServerName").value, oRecordset("Account Name").value)
+                    InsertAccountRow(DbPermissionConn, ADConnectionManager.GetSQLTablesName() & objExport.Gstr_TableTimeStamp & "tblRevokeManagerAccountsList", oRecordset("ReportID").value, oRecordset("ServerName").value, oRecordset("Account Name").value)
 
                     oRecordset.MoveNext()
                 End While
@@ -226,10 +226,10 @@ Partial Friend Class frmManagerExport
 
         If BackEndDatabase = 0 Then
             DbConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src", True))
-            DbPermissionConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & ad.DbName("Permission Manager"))
+            DbPermissionConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objExport.DbName("Permission Manager"))
         Else
             OpenDBConnectionEx(DbConn, ADConnectionManager.GetSQLDBName())
-            OpenDBConnectionEx(DbPermissionConn, ad.SingleSQLDbName("Permission Manager"))
+            OpenDBConnectionEx(DbPermissionConn, objExport.SingleSQLDbName("Permission Manager"))
 
             tableName = ADConnectionManager.GetSQLTablesName() & "Info"
         End If
@@ -242,7 +242,7 @@ Partial Friend Class frmManagerExport
             oRecordset.Open("Select * from [" & tableName & "tblManagerAccountsList] where TaskName = " & Quotes(strTaskName), DbConn, 0, 1)
             If oRecordset.State Then
                 While Not (oRecordset.EOF)
-                    InsertAccountRow(DbPermissionConn, ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "tblManagerAccountsList", oRecordset("ReportID").value, oRecordset("ServerName").value, oRecordset("Account Name").value)
+                    InsertAccountRow(DbPermissionConn, ADConnectionManager.GetSQLTablesName() & objExport.Gstr_TableTimeStamp & "tblManagerAccountsList", oRecordset("ReportID").value, oRecordset("ServerName").value, oRecordset("Account Name").value)
 
                     oRecordset.MoveNext()
                 End While

@@ -39,10 +39,10 @@ Partial Friend Class frmManagerExport
 
         If BackEndDatabase = 0 Then
             Lc_Con.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src", True))
-            Lc_Con1.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & ad.DbName("Permission Manager"))
+            Lc_Con1.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objExport.DbName("Permission Manager"))
         Else
             OpenDBConnectionEx(Lc_Con, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName())
-            OpenDBConnectionEx(Lc_Con1, ad.SingleSQLDbName("Permission Manager"))
+            OpenDBConnectionEx(Lc_Con1, objExport.SingleSQLDbName("Permission Manager"))
             ' Only the SQL Server source table gets this prefix; with Access the source table name
             ' stays bare. The insert target always gets the tables name plus Gstr_TableTimeStamp.
             Lc_SQLTabName = NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "Info"
@@ -58,7 +58,7 @@ Partial Friend Class frmManagerExport
                     ' source value. Each row is inserted on its own with no transaction, so an
                     ' error partway keeps the rows already copied. Rows already in the target are
                     ' not checked, so a second call adds duplicates.
-                    CreateSqlCommand(Lc_Con1, "Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "tblRevokeManagerPermissions] ([TaskName],[Permissions]) values (?,?)", strTaskName, Lc_Rs("Permissions").value).Execute()
+                    CreateSqlCommand(Lc_Con1, "Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objExport.Gstr_TableTimeStamp & "tblRevokeManagerPermissions] ([TaskName],[Permissions]) values (?,?)", strTaskName, Lc_Rs("Permissions").value).Execute()
                     Lc_Rs.MoveNext()
                 End While
                 Lc_Rs.Close()
@@ -96,10 +96,10 @@ Partial Friend Class frmManagerExport
 
         If BackEndDatabase = 0 Then
             Lc_Con.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src", True))
-            Lc_Con1.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & ad.DbName("Permission Manager"))
+            Lc_Con1.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objExport.DbName("Permission Manager"))
         Else
             OpenDBConnectionEx(Lc_Con, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName())
-            OpenDBConnectionEx(Lc_Con1, ad.SingleSQLDbName("Permission Manager"))
+            OpenDBConnectionEx(Lc_Con1, objExport.SingleSQLDbName("Permission Manager"))
             Lc_SQLTabName = NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "Info"
         End If
 
@@ -110,7 +110,7 @@ Partial Friend Class frmManagerExport
                 While Not Lc_Rs.EOF
                     ' Start and end strings are copied as a pair; a null in either one lands as an
                     ' empty string.
-                    CreateSqlCommand(Lc_Con1, "Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "tblRevokeManagerFolderSearch] ([TaskName],[SearchStartString],[SearchEndString]) values (?,?,?)", strTaskName, Lc_Rs("SearchStartString").value, Lc_Rs("SearchEndString").value).Execute()
+                    CreateSqlCommand(Lc_Con1, "Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objExport.Gstr_TableTimeStamp & "tblRevokeManagerFolderSearch] ([TaskName],[SearchStartString],[SearchEndString]) values (?,?,?)", strTaskName, Lc_Rs("SearchStartString").value, Lc_Rs("SearchEndString").value).Execute()
 
                     Lc_Rs.MoveNext()
                 End While
@@ -146,10 +146,10 @@ Partial Friend Class frmManagerExport
 
         If BackEndDatabase = 0 Then
             Lc_Con.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src", True))
-            Lc_Con1.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & ad.DbName("Permission Manager"))
+            Lc_Con1.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objExport.DbName("Permission Manager"))
         Else
             OpenDBConnectionEx(Lc_Con, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName())
-            OpenDBConnectionEx(Lc_Con1, ad.SingleSQLDbName("Permission Manager"))
+            OpenDBConnectionEx(Lc_Con1, objExport.SingleSQLDbName("Permission Manager"))
             Lc_SQLTabName = NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "Info"
         End If
 
@@ -159,7 +159,7 @@ Partial Friend Class frmManagerExport
             Lc_Rs = CreateSqlCommand(Lc_Con, "Select * from [" & Lc_SQLTabName & "tblManagerPermissions] where TaskName = ?", strTaskName).Execute()
             If Lc_Rs.State Then
                 While Not Lc_Rs.EOF
-                    CreateSqlCommand(Lc_Con1, "Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "tblManagerPermissions] ([TaskName],[Permissions]) values (?,?)", strTaskName, Lc_Rs("Permissions").value).Execute()
+                    CreateSqlCommand(Lc_Con1, "Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objExport.Gstr_TableTimeStamp & "tblManagerPermissions] ([TaskName],[Permissions]) values (?,?)", strTaskName, Lc_Rs("Permissions").value).Execute()
                     Lc_Rs.MoveNext()
                 End While
                 Lc_Rs.Close()
@@ -194,10 +194,10 @@ Partial Friend Class frmManagerExport
 
         If BackEndDatabase = 0 Then
             Lc_Con.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src", True))
-            Lc_Con1.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & ad.DbName("Permission Manager"))
+            Lc_Con1.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objExport.DbName("Permission Manager"))
         Else
             OpenDBConnectionEx(Lc_Con, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName())
-            OpenDBConnectionEx(Lc_Con1, ad.SingleSQLDbName("Permission Manager"))
+            OpenDBConnectionEx(Lc_Con1, objExport.SingleSQLDbName("Permission Manager"))
             Lc_SQLTabName = NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "Info"
         End If
 
@@ -206,7 +206,7 @@ Partial Friend Class frmManagerExport
             Lc_Rs = CreateSqlCommand(Lc_Con, "Select * from [" & Lc_SQLTabName & "tblRevokeManagerOrphanedSIDs] where TaskName = ?", strTaskName).Execute()
             If Lc_Rs.State Then
                 While Not Lc_Rs.EOF
-                    CreateSqlCommand(Lc_Con1, "Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "tblRevokeManagerOrphanedSIDs] ([TaskName],[SID]) values (?,?)", strTaskName, Lc_Rs("SID").value).Execute()
+                    CreateSqlCommand(Lc_Con1, "Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objExport.Gstr_TableTimeStamp & "tblRevokeManagerOrphanedSIDs] ([TaskName],[SID]) values (?,?)", strTaskName, Lc_Rs("SID").value).Execute()
                     Lc_Rs.MoveNext()
                 End While
                 Lc_Rs.Close()

@@ -32,10 +32,10 @@ Partial Friend Class frmManagerExport
         ' Server. With Access, sTableName stays empty, so the source table name has no prefix.
         If BackEndDatabase = 0 Then
             Adoconn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSManagerInfo.src", True))
-            Adoconnauditinfo.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & ad.DbName("Permission Manager"))
+            Adoconnauditinfo.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objExport.DbName("Permission Manager"))
         Else
             OpenDBConnectionEx(Adoconn, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName())
-            OpenDBConnectionEx(Adoconnauditinfo, ad.SingleSQLDbName("Permission Manager"))
+            OpenDBConnectionEx(Adoconnauditinfo, objExport.SingleSQLDbName("Permission Manager"))
             sTableName = NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "Info"
         End If
         ' ADO State is a bit mask where open is 1, so the bitwise And gives 1 only when both
@@ -51,7 +51,7 @@ Partial Friend Class frmManagerExport
                     ' strTaskName. The target table name carries the SQL tables prefix and
                     ' Gstr_TableTimeStamp on both back ends. When the task has no saved rows,
                     ' nothing is inserted.
-                    Adoconnauditinfo.Execute("Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "tblRevokeManagerAcetypes] ([TaskName],[Name])" & _
+                    Adoconnauditinfo.Execute("Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objExport.Gstr_TableTimeStamp & "tblRevokeManagerAcetypes] ([TaskName],[Name])" & _
                     " values (" & Quotes(strTaskName) & "," & (Quotes(AdoRs("Name").value)) & ")")
                     AdoRs.MoveNext()
                 End While
@@ -84,10 +84,10 @@ Partial Friend Class frmManagerExport
 
         If BackEndDatabase = 0 Then
             Adoconn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSManagerInfo.src", True))
-            Adoconnauditinfo.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & ad.DbName("Permission Manager"))
+            Adoconnauditinfo.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objExport.DbName("Permission Manager"))
         Else
             OpenDBConnectionEx(Adoconn, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName())
-            OpenDBConnectionEx(Adoconnauditinfo, ad.SingleSQLDbName("Permission Manager"))
+            OpenDBConnectionEx(Adoconnauditinfo, objExport.SingleSQLDbName("Permission Manager"))
             strSettingsTableName = NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "Info"
         End If
         If Adoconn.State And Adoconnauditinfo.State Then
@@ -95,7 +95,7 @@ Partial Friend Class frmManagerExport
             AdoRs.Open("Select * from [" & strSettingsTableName & "tblManagerAceTypes]" & " where TaskName = " & Quotes(strTaskName), Adoconn, 0, 1)
             If AdoRs.State Then
                 While Not AdoRs.EOF
-                    Adoconnauditinfo.Execute("Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "tblManagerAcetypes] ([TaskName],[Name])" & _
+                    Adoconnauditinfo.Execute("Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objExport.Gstr_TableTimeStamp & "tblManagerAcetypes] ([TaskName],[Name])" & _
                     " values (" & Quotes(strTaskName) & "," & (Quotes(AdoRs("Name").value)) & ")")
                     AdoRs.MoveNext()
                 End While
@@ -126,10 +126,10 @@ Partial Friend Class frmManagerExport
 
         If BackEndDatabase = 0 Then
             Adoconn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSManagerInfo.src", True))
-            Adoconnauditinfo.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & ad.DbName("Permission Manager"))
+            Adoconnauditinfo.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objExport.DbName("Permission Manager"))
         Else
             OpenDBConnectionEx(Adoconn, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName())
-            OpenDBConnectionEx(Adoconnauditinfo, ad.SingleSQLDbName("Permission Manager"))
+            OpenDBConnectionEx(Adoconnauditinfo, objExport.SingleSQLDbName("Permission Manager"))
             strSettingsTableName = NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "Info"
         End If
         If Adoconn.State And Adoconnauditinfo.State Then
@@ -137,7 +137,7 @@ Partial Friend Class frmManagerExport
             AdoRs.Open("Select * from [" & strSettingsTableName & "tblManagerApplyontoOption]" & " where TaskName = " & Quotes(strTaskName), Adoconn, 0, 1)
             If AdoRs.State Then
                 While Not AdoRs.EOF
-                    Adoconnauditinfo.Execute("Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "tblManagerApplyontoOption] ([TaskName],[Name],[Mode])" & _
+                    Adoconnauditinfo.Execute("Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objExport.Gstr_TableTimeStamp & "tblManagerApplyontoOption] ([TaskName],[Name],[Mode])" & _
                     " values (" & Quotes(strTaskName) & "," & (Quotes(AdoRs("Name").value)) & "," & (Quotes(AdoRs("Mode").value)) & ")")
                     AdoRs.MoveNext()
                 End While

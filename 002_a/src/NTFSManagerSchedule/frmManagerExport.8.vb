@@ -19,7 +19,7 @@ Partial Friend Class frmManagerExport
         Dim Lstr_TaskFolder As String
 
         Lobj_NTFSPermission = New NTFSManagerAnalyser.PermissionAnalyser()
-        With ad
+        With objExport
             Lstr_TaskFolder = CStr(objADORecordsetExport("Export Path").value & "\" & Me.strTaskName)
             ' MkDir raises an error when the task folder already exists. Err.Clear then drops it
             ' so no earlier error stays in Err.
@@ -35,7 +35,7 @@ Partial Friend Class frmManagerExport
             ' Every record of objADORecordsetExport is one report. All reports in a run share the dated folder set
             ' above.
             While Not objADORecordsetExport.EOF
-                Lobj_NTFSPermission.GObj_DataHandler = ad
+                Lobj_NTFSPermission.GObj_DataHandler = objExport
                 ADConnectionManager.BackEndDatabase = BackEndDatabase
                 ADConnectionManager.SQLServerName = SQLServerName
                 ADConnectionManager.SQLServerUserName = SQLServerUserName
@@ -74,7 +74,7 @@ Partial Friend Class frmManagerExport
             ' matches, Kill raises an error and the next line still runs.
             Kill(.GStr_Path + "*.dat")
 
-            Me.DropTaskSQLTables_test(ad.SingleSQLDbName("."))
+            Me.DropTaskSQLTables_test(objExport.SingleSQLDbName("."))
         End With
 
 
@@ -93,7 +93,7 @@ Partial Friend Class frmManagerExport
 
         Lstr_Resource = ""
         'Clear the grid values
-        With ad
+        With objExport
 
             With .GFrm
                 ' Setting ColumnCount to 0 removes all columns and rows, so no data from an
@@ -109,7 +109,7 @@ Partial Friend Class frmManagerExport
             Me.txtStatus.Text = "Collecting permissions settings..."
             Me.Refresh()
             Lobj_NTFSPermission = New NTFSManagerAnalyser.PermissionAnalyser()
-            Lobj_NTFSPermission.GObj_DataHandler = ad
+            Lobj_NTFSPermission.GObj_DataHandler = objExport
             ' The connection settings are copied in again before the database checks, because this
             ' method can also be called without the task loop.
             ADConnectionManager.BackEndDatabase = BackEndDatabase
@@ -122,12 +122,12 @@ Partial Friend Class frmManagerExport
             ' With BackEndDatabase 0, CheckDb runs once and then CheckDbWithCount runs for itr 1
             ' to 12, which is 12 calls. Any other backend takes one timestamped SQL check.
             If (BackEndDatabase = 0) Then
-                ad.CheckDb("Permission Manager")
+                objExport.CheckDb("Permission Manager")
                 For itr = 1 To 11 + 1
-                    ad.CheckDbWithCount("Permission Manager", itr)
+                    objExport.CheckDbWithCount("Permission Manager", itr)
                 Next
             Else
-                ad.CheckScheduleSQLDB("Permission Manager", ad.Gstr_TableTimeStamp)
+                objExport.CheckScheduleSQLDB("Permission Manager", objExport.Gstr_TableTimeStamp)
             End If
 
             ' There are eleven checks, each followed by one progress step, and one more step comes
@@ -166,7 +166,7 @@ Partial Friend Class frmManagerExport
             Me.Refresh()
             ' IIf evaluates both DbName and SingleSQLDbName. Only the one that matches
             ' BackEndDatabase is passed on.
-            Me.PrepareRevokeFolderPermissionsReportEx(objADORecordsetExport("Report Name").Value, Me.strTaskName, IIf(BackEndDatabase = 0, ad.DbName("Permission Manager"), ad.SingleSQLDbName("Permission Manager")), ad.Gstr_TableTimeStamp, objADORecordsetExport("Export").value)
+            Me.PrepareRevokeFolderPermissionsReportEx(objADORecordsetExport("Report Name").Value, Me.strTaskName, IIf(BackEndDatabase = 0, objExport.DbName("Permission Manager"), objExport.SingleSQLDbName("Permission Manager")), objExport.Gstr_TableTimeStamp, objADORecordsetExport("Export").value)
             VrvXX.Increment()
             .GStr_Tab = Lobj_NTFSPermission.GetReportName(objADORecordsetExport("Report Name").value)
             Lobj_NTFSPermission = Nothing
@@ -184,7 +184,7 @@ Partial Friend Class frmManagerExport
         Dim Lstr_TaskFolder As String
 
         Lobj_NTFSPermission = New NTFSManagerAnalyser.PermissionAnalyser()
-        With ad
+        With objExport
             Lstr_TaskFolder = CStr(objADORecordsetExport("Export Path").value & "\" & Me.strTaskName)
             MkDir(Lstr_TaskFolder)
             Err.Clear()
@@ -197,7 +197,7 @@ Partial Friend Class frmManagerExport
                 Directory.CreateDirectory(.Gstr_ExportPath)
             End If
             While Not objADORecordsetExport.EOF
-                Lobj_NTFSPermission.GObj_DataHandler = ad
+                Lobj_NTFSPermission.GObj_DataHandler = objExport
                 ADConnectionManager.BackEndDatabase = BackEndDatabase
                 ADConnectionManager.SQLServerName = SQLServerName
                 ADConnectionManager.SQLServerUserName = SQLServerUserName
@@ -231,7 +231,7 @@ Partial Friend Class frmManagerExport
             End While
             Kill(.GStr_Path + "*.dat")
 
-            Me.DropTaskSQLTables_test(ad.SingleSQLDbName("."))
+            Me.DropTaskSQLTables_test(objExport.SingleSQLDbName("."))
         End With
 
 
@@ -245,7 +245,7 @@ Partial Friend Class frmManagerExport
 
         Lstr_Resource = ""
         'Clear the grid values
-        With ad
+        With objExport
 
             With .GFrm
                 .Grd1.ColumnCount = 0
@@ -258,7 +258,7 @@ Partial Friend Class frmManagerExport
             Me.txtStatus.Text = "Collecting permissions settings..."
             Me.Refresh()
             Lobj_NTFSPermission = New NTFSManagerAnalyser.PermissionAnalyser()
-            Lobj_NTFSPermission.GObj_DataHandler = ad
+            Lobj_NTFSPermission.GObj_DataHandler = objExport
             ADConnectionManager.BackEndDatabase = BackEndDatabase
             ADConnectionManager.SQLServerName = SQLServerName
             ADConnectionManager.SQLServerUserName = SQLServerUserName
@@ -267,12 +267,12 @@ Partial Friend Class frmManagerExport
 
 
             If (BackEndDatabase = 0) Then
-                ad.CheckDb("Permission Manager")
+                objExport.CheckDb("Permission Manager")
                 For itr = 1 To 11 + 1
-                    ad.CheckDbWithCount("Permission Manager", itr)
+                    objExport.CheckDbWithCount("Permission Manager", itr)
                 Next
             Else
-                ad.CheckScheduleSQLDB("Permission Manager", ad.Gstr_TableTimeStamp)
+                objExport.CheckScheduleSQLDB("Permission Manager", objExport.Gstr_TableTimeStamp)
             End If
 
             ' There are six grant checks and one step after the sheet, so this report advances the
@@ -298,7 +298,7 @@ Partial Friend Class frmManagerExport
             Me.txtStatus.Text = "Collecting permissions..."
             Me.Refresh()
 
-            Me.br(objADORecordsetExport("Report Name").Value, Me.strTaskName, IIf(BackEndDatabase = 0, ad.DbName("Permission Manager"), ad.SingleSQLDbName("Permission Manager")), ad.Gstr_TableTimeStamp, objADORecordsetExport("Export").value)
+            Me.br(objADORecordsetExport("Report Name").Value, Me.strTaskName, IIf(BackEndDatabase = 0, objExport.DbName("Permission Manager"), objExport.SingleSQLDbName("Permission Manager")), objExport.Gstr_TableTimeStamp, objADORecordsetExport("Export").value)
             VrvXX.Increment()
             .GStr_Tab = Lobj_NTFSPermission.GetReportName(objADORecordsetExport("Report Name").value)
             Lobj_NTFSPermission = Nothing

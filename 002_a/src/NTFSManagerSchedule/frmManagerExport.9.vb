@@ -108,11 +108,11 @@ Partial Friend Class frmManagerExport
 
         oPermissionAnalyser = New PermissionAnalyser
 
-        oPermissionAnalyser.GObj_DataHandler = ad
+        oPermissionAnalyser.GObj_DataHandler = objExport
 
         ' The tab name is "Reports-" followed by the category, e.g. "Reports-Shares" for category
         ' "Shares".
-        ad.GStr_Tab = "Reports" & "-" & Str_Category
+        objExport.GStr_Tab = "Reports" & "-" & Str_Category
 
 
         ' The connection settings are copied onto ADConnectionManager before Collect is called
@@ -126,8 +126,8 @@ Partial Friend Class frmManagerExport
 
         ' The comparison ignores case, so "xls" also becomes "XLSX". Every other format passes
         ' through unchanged.
-        If Not String.Equals(ad.Gstr_ExportFormat, "XLS", StringComparison.InvariantCultureIgnoreCase) Then
-            strReportFormat = ad.Gstr_ExportFormat
+        If Not String.Equals(objExport.Gstr_ExportFormat, "XLS", StringComparison.InvariantCultureIgnoreCase) Then
+            strReportFormat = objExport.Gstr_ExportFormat
         Else
             strReportFormat = "XLSX"
         End If
@@ -544,7 +544,7 @@ Label_Err:
 
                 If mGlob.OpenDBConnectionEx(ObjSession, strDatabase) Then
 
-                    strSiteCodesQuery = "Select name from sys.objects where name like " & mGlob.Quotes(ADConnectionManager.GetSQLTablesName() & ad.Gstr_TableTimeStamp & "%")
+                    strSiteCodesQuery = "Select name from sys.objects where name like " & mGlob.Quotes(ADConnectionManager.GetSQLTablesName() & objExport.Gstr_TableTimeStamp & "%")
                     If mGlob.OpenRecordsetEx(ObjSession, objRS, strSiteCodesQuery) Then
 
                         While Not objRS.Eof

@@ -254,7 +254,7 @@ Partial Friend Class frmManagerExport
 			objADORecordsetExport.Open("Select * From [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "InfotblManagerScheduledReports] Where LOWER(TaskName) = " & Quotes(LCase(strTaskName)), objADOConnectionExport, 0, 1)
 		End If
 
-		ad = New NTFSManagerAnalyser.DataHandler
+		objExport = New NTFSManagerAnalyser.DataHandler
 
 		' These connection settings are copied in before the grant or revoke step runs.
 		NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase
@@ -263,7 +263,7 @@ Partial Friend Class frmManagerExport
 		NTFSSecurityManagementSuiteCommon.ADConnectionManager.SQLServerUserPassword = SQLServerUserPassword
 		NTFSSecurityManagementSuiteCommon.ADConnectionManager.CurrentAuthMode = CurrentAuthMode
 
-		With ad
+		With objExport
 			.GStr_Interactive = "N"
 			.GFrm = Me
 			.GGrid = Grd1
@@ -279,20 +279,20 @@ Partial Friend Class frmManagerExport
 				If BackEndDatabase = 1 Then
 					' The table stamp is 14 characters: an 8-digit date followed by a 6-digit
 					' time.
-					ad.Gstr_TableTimeStamp = Format(Today, "yyyyMMdd").Trim() & Format(TimeOfDay, "hhmmss")
+					objExport.Gstr_TableTimeStamp = Format(Today, "yyyyMMdd").Trim() & Format(TimeOfDay, "hhmmss")
 					SQLExportTimeStamp = DateTime.Now.ToString()
 				End If
 				RunGrantPermissionsTask()
-				CreateReportFromSQLtoExcel(ad.Gstr_ExportPath, "<Grant permissions>", dtRunStart)
+				CreateReportFromSQLtoExcel(objExport.Gstr_ExportPath, "<Grant permissions>", dtRunStart)
 			Case "Revoke Permissions"
 				If BackEndDatabase = 1 Then
-					ad.Gstr_TableTimeStamp = Format(Today, "yyyyMMdd").Trim() & Format(TimeOfDay, "hhmmss")
+					objExport.Gstr_TableTimeStamp = Format(Today, "yyyyMMdd").Trim() & Format(TimeOfDay, "hhmmss")
 					SQLExportTimeStamp = DateTime.Now.ToString()
 				End If
 				RunRevokePermissionsTask()
-				CreateReportFromSQLtoExcel(ad.Gstr_ExportPath, "<Revoke permissions>", dtRunStart)
+				CreateReportFromSQLtoExcel(objExport.Gstr_ExportPath, "<Revoke permissions>", dtRunStart)
 		End Select
-		ad = Nothing
+		objExport = Nothing
 
 		WriteToLogFile(NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), 0, "Schedule End - " & strTaskName, "Schedule", "Activate", Nothing)
 		' Closing the window ends the unattended run.
