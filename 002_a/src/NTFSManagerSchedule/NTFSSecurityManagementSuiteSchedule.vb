@@ -27,9 +27,9 @@ Partial Friend Class frmManagerExport
     Dim objADOConnectionExport As Object
     Dim blnStartFlag As Boolean
     Dim ae As NTFSAuditorManager.DataHandler
-    Dim ci5Zn As Short
-    Dim IE2ylZ As Boolean
-    Dim am As Boolean
+    Dim intReportCategory As Short
+    Dim blnHasReportRequiringUsersListSelection As Boolean
+    Dim blnHasReportRequiringSharesListSelection As Boolean
 
 
 #End Region
@@ -39,7 +39,7 @@ Partial Friend Class frmManagerExport
         blnInUse = False
         blnStartFlag = True
         ai = True
-        ci5Zn = 0
+        intReportCategory = 0
 
         objDH.CheckDb("ViewReport")
 
@@ -155,14 +155,14 @@ Partial Friend Class frmManagerExport
 
         If strCheckType = "Grant Permissions" Then
 
-            Call GetManagerScheduledReportUserAndShareListSelectionProperties(strTaskName, mGlob.CurrentPath("NTFSManagerInfo.src"), ci5Zn, IE2ylZ, am)
+            Call GetManagerScheduledReportUserAndShareListSelectionProperties(strTaskName, mGlob.CurrentPath("NTFSManagerInfo.src"), intReportCategory, blnHasReportRequiringUsersListSelection, blnHasReportRequiringSharesListSelection)
         ElseIf strCheckType = "Revoke Permissions" Then
 
-            Call GetManagerScheduledReportUserAndShareListSelectionProperties(strTaskName, mGlob.CurrentPath("NTFSManagerInfo.src"), ci5Zn, IE2ylZ, am)
+            Call GetManagerScheduledReportUserAndShareListSelectionProperties(strTaskName, mGlob.CurrentPath("NTFSManagerInfo.src"), intReportCategory, blnHasReportRequiringUsersListSelection, blnHasReportRequiringSharesListSelection)
 
         End If
 
-        If ci5Zn = 0 Then
+        If intReportCategory = 0 Then
 
             If BackEndDatabase = 0 Then
                 objADORecordsetExport.Open("Select * From tblSchedules Where lcase(TaskName) = " & Quotes(LCase(strTaskName)), objADOConnectionExport, 2, 3)
@@ -188,7 +188,7 @@ Partial Friend Class frmManagerExport
             fennodexProgBar.Visible = True
             LblStatus.Visible = True
 
-        ElseIf ci5Zn = 1 Or ci5Zn = 2 Then
+        ElseIf intReportCategory = 1 Or intReportCategory = 2 Then
             txtStatus.Text = ""
             txtFolderName.Text = ""
             txtStatus.Visible = True
