@@ -175,10 +175,10 @@ Partial Friend Class frmManagerExport
                 End
             End If
 
-            VrvXX = New FennodexProgressControl
+            objProgressBar = New FennodexProgressControl
 
-            VrvXX.Initialize()
-            VrvXX.Maximum = objADORecordsetExport.recordcount * 2
+            objProgressBar.Initialize()
+            objProgressBar.Maximum = objADORecordsetExport.recordcount * 2
 
             objADORecordsetExport.Close()
 
@@ -195,10 +195,10 @@ Partial Friend Class frmManagerExport
             txtFolderName.Visible = True
             LblStatus.Visible = False
 
-            VrvXX = New FennodexProgressControl
+            objProgressBar = New FennodexProgressControl
 
-            VrvXX.Initialize()
-            VrvXX.Maximum = 6
+            objProgressBar.Initialize()
+            objProgressBar.Maximum = 6
             Show()
             Refresh()
             BringToFront()

@@ -8,7 +8,7 @@ Partial Friend Class frmManagerExport
     Inherits System.Windows.Forms.Form
 
 
-    Private VrvXX As NTFSManagerSchedule.FennodexProgressControl 'used for progress bar
+    Private objProgressBar As NTFSManagerSchedule.FennodexProgressControl 'used for progress bar
 
 
     Private Sub RunRevokePermissionsTask()
@@ -134,40 +134,40 @@ Partial Friend Class frmManagerExport
             ' after the sheet, for 12 in all.
             Add_RevokePermissions()
 
-            VrvXX.Increment()
+            objProgressBar.Increment()
             CopyRevokeManagerAccounts()
-            VrvXX.Increment()
+            objProgressBar.Increment()
             Add_RevokeOrphanedSID()
-            VrvXX.Increment()
+            objProgressBar.Increment()
             xAYKJZ()
-            VrvXX.Increment()
+            objProgressBar.Increment()
 
             bg()
-            VrvXX.Increment()
+            objProgressBar.Increment()
             Add_RevokeFldrSearch()
-            VrvXX.Increment()
+            objProgressBar.Increment()
 
             tbQWqZ()
-            VrvXX.Increment()
+            objProgressBar.Increment()
 
             bo()
-            VrvXX.Increment()
+            objProgressBar.Increment()
 
             bu()
-            VrvXX.Increment()
+            objProgressBar.Increment()
 
             bv()
-            VrvXX.Increment()
+            objProgressBar.Increment()
 
             bw()
-            VrvXX.Increment()
+            objProgressBar.Increment()
 
             Me.txtStatus.Text = "Collecting permissions..."
             Me.Refresh()
             ' IIf evaluates both DbName and SingleSQLDbName. Only the one that matches
             ' BackEndDatabase is passed on.
             Me.PrepareRevokeFolderPermissionsReportEx(objADORecordsetExport("Report Name").Value, Me.strTaskName, IIf(BackEndDatabase = 0, objExport.DbName("Permission Manager"), objExport.SingleSQLDbName("Permission Manager")), objExport.Gstr_TableTimeStamp, objADORecordsetExport("Export").value)
-            VrvXX.Increment()
+            objProgressBar.Increment()
             .GStr_Tab = Lobj_NTFSPermission.GetReportName(objADORecordsetExport("Report Name").value)
             Lobj_NTFSPermission = Nothing
 
@@ -278,28 +278,28 @@ Partial Friend Class frmManagerExport
             ' There are six grant checks and one step after the sheet, so this report advances the
             ' progress bar seven times, against twelve for revoke.
             Add_ManagerPermissions()
-            VrvXX.Increment()
+            objProgressBar.Increment()
 
             CopyManagerAccounts()
-            VrvXX.Increment()
+            objProgressBar.Increment()
 
             bp()
-            VrvXX.Increment()
+            objProgressBar.Increment()
 
             bh()
-            VrvXX.Increment()
+            objProgressBar.Increment()
 
             WZnwW()
-            VrvXX.Increment()
+            objProgressBar.Increment()
 
             ApplyRules()
-            VrvXX.Increment()
+            objProgressBar.Increment()
 
             Me.txtStatus.Text = "Collecting permissions..."
             Me.Refresh()
 
             Me.br(objADORecordsetExport("Report Name").Value, Me.strTaskName, IIf(BackEndDatabase = 0, objExport.DbName("Permission Manager"), objExport.SingleSQLDbName("Permission Manager")), objExport.Gstr_TableTimeStamp, objADORecordsetExport("Export").value)
-            VrvXX.Increment()
+            objProgressBar.Increment()
             .GStr_Tab = Lobj_NTFSPermission.GetReportName(objADORecordsetExport("Report Name").value)
             Lobj_NTFSPermission = Nothing
 
