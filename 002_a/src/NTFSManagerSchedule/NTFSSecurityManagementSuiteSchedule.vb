@@ -38,7 +38,7 @@ Partial Friend Class frmManagerExport
 
         blnInUse = False
         blnStartFlag = True
-        ai = True
+        blnRefreshStatus = True
         intReportCategory = 0
 
         objDH.CheckDb("ViewReport")

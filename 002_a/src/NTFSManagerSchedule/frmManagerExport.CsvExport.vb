@@ -4,7 +4,7 @@ Partial Friend Class frmManagerExport
 
 #Region "Variable Declaration"
 
-    Dim ai As Boolean
+    Dim blnRefreshStatus As Boolean
 #End Region
 
 #Region "Function ExportasCSVUsingdatatable"
@@ -170,7 +170,7 @@ Partial Friend Class frmManagerExport
 
     Private Sub txtFolderName_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txtFolderName.TextChanged
 
-        If (ai) Then
+        If (blnRefreshStatus) Then
             txtFolderName.Refresh()
             ' DoEvents repaints the form during long work, but it also handles any queued user
             ' input.
@@ -182,7 +182,7 @@ Partial Friend Class frmManagerExport
 
     Private Sub txtStatus_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txtStatus.TextChanged
 
-        If (ai) Then
+        If (blnRefreshStatus) Then
 
             txtStatus.Refresh()
             Application.DoEvents()
