@@ -20,7 +20,7 @@ Partial Friend Class frmManagerExport
     ''' <remarks>
     ''' </remarks>
     ''' -----------------------------------------------------------------------------
-    Private Sub xAYKJZ()
+    Private Sub Add_RevokeSharedFoldersList()
 
         ' Errors do not stop this method: a failed open, field copy or update moves on to the next
         ' statement, so the cleanup blocks at the end always run.
@@ -143,9 +143,9 @@ Partial Friend Class frmManagerExport
     ''' <remarks>
     ''' </remarks>
     ''' -----------------------------------------------------------------------------
-    Private Sub tbQWqZ()
+    Private Sub Add_RevokeOptions()
 
-        ' Same flow as xAYKJZ, applied to the revoke options table instead of the shared folders
+        ' Same flow as Add_RevokeSharedFoldersList, applied to the revoke options table instead of the shared folders
         ' list.
         On Error Resume Next
         Dim RetValS, RetValIN As Boolean
@@ -160,7 +160,7 @@ Partial Friend Class frmManagerExport
             RetValS = OpenConnection(DBObjSS, mGlob.CurrentPath("NTFSManagerInfo.src", True))
             RetValIN = OpenConnection(DBObjIN, objExport.DbName("Permission Manager"))
             locssrecOpen = OpenRecordSet(tmpRsFSIN, "SELECT * FROM [tblRevokeManageroptions] WHERE TaskName = " & Quotes(strTaskName) & "", DBObjSS, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
-            ' Empty recordset used only to append rows, as with WHERE 1=2 in xAYKJZ.
+            ' Empty recordset used only to append rows, as with WHERE 1=2 in Add_RevokeSharedFoldersList.
             locinforecOpen = OpenRecordSet(tmpRsFSSS, "SELECT * FROM [tblRevokeManageroptions] WHERE 1=2", DBObjIN, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic, mGlob.CursorLocationEnum.adUseServer)
         Else
             RetValS = OpenDBConnectionEx(DBObjSS, ADConnectionManager.GetSQLDBName)

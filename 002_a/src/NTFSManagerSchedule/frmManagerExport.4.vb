@@ -10,7 +10,7 @@ Partial Friend Class frmManagerExport
     ''' Copies the folder-level revoke options of task strTaskName from the settings source into the
     ''' Permission Manager database, one new row per source row.
     ''' </summary>
-    Private Sub bg()
+    Private Sub Add_RevokeFolderLevels()
 
         ' Any failing statement is skipped and execution continues, so the open flags below decide
         ' whether copying happens, and cleanup still runs after a mid-loop error.
@@ -126,9 +126,9 @@ Partial Friend Class frmManagerExport
 
     ''' <summary>
     ''' Copies the shared-folder list of task strTaskName into the Permission Manager database in the
-    ''' same way as bg.
+    ''' same way as Add_RevokeFolderLevels.
     ''' </summary>
-    Private Sub bh()
+    Private Sub Add_ManagerSharedFoldersList()
 
         On Error Resume Next
         Dim objmun As Object = Nothing

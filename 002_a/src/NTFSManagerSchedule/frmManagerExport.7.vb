@@ -17,7 +17,7 @@ Partial Friend Class frmManagerExport
     ''' Copies the revoke access-type names saved for task strTaskName into the working permissions
     ''' database.
     ''' </summary>
-    Private Sub bo()
+    Private Sub Add_RevokeAceTypes()
         Dim Adoconn As Object = Nothing
         Dim Adoconnauditinfo As Object = Nothing
         Dim AdoRs As Object = Nothing
@@ -68,9 +68,9 @@ Partial Friend Class frmManagerExport
     End Sub
 
     ''' <summary>
-    ''' Does the same copy as bo, for the manager access-type names.
+    ''' Does the same copy as Add_RevokeAceTypes, for the manager access-type names.
     ''' </summary>
-    Private Sub bp()
+    Private Sub Add_ManagerAceTypes()
         Dim Adoconn As Object = Nothing
         Dim Adoconnauditinfo As Object = Nothing
         Dim AdoRs As Object = Nothing
@@ -113,7 +113,7 @@ Partial Friend Class frmManagerExport
     ''' <summary>
     ''' Does the same copy for the apply-onto options, carrying Mode along with Name.
     ''' </summary>
-    Private Sub WZnwW()
+    Private Sub Add_ManagerApplyontoOption()
         Dim Adoconn As Object = Nothing
         Dim Adoconnauditinfo As Object = Nothing
         Dim AdoRs As Object = Nothing

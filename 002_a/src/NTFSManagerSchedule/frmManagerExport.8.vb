@@ -139,18 +139,18 @@ Partial Friend Class frmManagerExport
             objProgressBar.Increment()
             Add_RevokeOrphanedSID()
             objProgressBar.Increment()
-            xAYKJZ()
+            Add_RevokeSharedFoldersList()
             objProgressBar.Increment()
 
-            bg()
+            Add_RevokeFolderLevels()
             objProgressBar.Increment()
             Add_RevokeFldrSearch()
             objProgressBar.Increment()
 
-            tbQWqZ()
+            Add_RevokeOptions()
             objProgressBar.Increment()
 
-            bo()
+            Add_RevokeAceTypes()
             objProgressBar.Increment()
 
             bu()
@@ -283,13 +283,13 @@ Partial Friend Class frmManagerExport
             CopyManagerAccounts()
             objProgressBar.Increment()
 
-            bp()
+            Add_ManagerAceTypes()
             objProgressBar.Increment()
 
-            bh()
+            Add_ManagerSharedFoldersList()
             objProgressBar.Increment()
 
-            WZnwW()
+            Add_ManagerApplyontoOption()
             objProgressBar.Increment()
 
             ApplyRules()
