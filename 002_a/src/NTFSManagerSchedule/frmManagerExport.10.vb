@@ -11,7 +11,7 @@ Partial Friend Class frmManagerExport
     ''' Copies the saved entry types for task strTaskName from the settings database into the working
     ''' database. Every call appends, and rows already present for the task are left as they are.
     ''' </summary>
-    Private Sub bu()
+    Private Sub Add_ReplaceAceTypes()
         Dim lcon_bl As Object = Nothing
         Dim lcon_bl_bm As Object = Nothing
         Dim lrst As Object = Nothing
@@ -57,9 +57,9 @@ Partial Friend Class frmManagerExport
     End Sub
 
     ''' <summary>
-    ''' Same copy as bu, for the apply-onto options, with Mode carried across.
+    ''' Same copy as Add_ReplaceAceTypes, for the apply-onto options, with Mode carried across.
     ''' </summary>
-    Private Sub bv()
+    Private Sub Add_ReplaceApplyontoOption()
         Dim lcon_bl As Object = Nothing
         Dim lcon_bl_bm As Object = Nothing
         Dim lrst As Object = Nothing
@@ -95,10 +95,10 @@ Partial Friend Class frmManagerExport
     End Sub
 
     ''' <summary>
-    ''' Same copy as bu, for the selected entries, with user, share path and old permissions carried
+    ''' Same copy as Add_ReplaceAceTypes, for the selected entries, with user, share path and old permissions carried
     ''' across.
     ''' </summary>
-    Private Sub bw()
+    Private Sub Add_ReplaceSelectedEntries()
         Dim lcon_bl As Object = Nothing
         Dim lcon_bl_bm As Object = Nothing
         Dim lrst As Object = Nothing

@@ -153,13 +153,13 @@ Partial Friend Class frmManagerExport
             Add_RevokeAceTypes()
             objProgressBar.Increment()
 
-            bu()
+            Add_ReplaceAceTypes()
             objProgressBar.Increment()
 
-            bv()
+            Add_ReplaceApplyontoOption()
             objProgressBar.Increment()
 
-            bw()
+            Add_ReplaceSelectedEntries()
             objProgressBar.Increment()
 
             Me.txtStatus.Text = "Collecting permissions..."
