@@ -23,7 +23,7 @@ Partial Class frmManagerExport
     ''' permissions and outcome to ValidatorInfo.OpenStream, then adds a report entry. Runtime
     ''' errors are logged here and never reach the caller.
     ''' </summary>
-    Private Sub br(ByVal scheduleName As String, ByVal scheduleGroup As String, ByVal scheduleKey As String, ByVal settingsSource As String, unusedArg As String)
+    Private Sub PrepareGrantFolderPermissionsReportEx(ByVal scheduleName As String, ByVal scheduleGroup As String, ByVal scheduleKey As String, ByVal settingsSource As String, unusedArg As String)
         ' Any runtime error jumps to L1, is logged and then resumes at L0 for cleanup, so the
         ' caller cannot tell success from failure.
         On Error GoTo L1

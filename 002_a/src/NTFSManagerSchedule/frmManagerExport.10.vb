@@ -136,7 +136,7 @@ Partial Friend Class frmManagerExport
     ''' <summary>
     ''' Reads the stored entry type of a task into aceTypeName. Any failure is only logged.
     ''' </summary>
-    Private Sub bx(ByVal logfile As String, ByVal scheduleid As String, ByVal dbName As String, ByRef aceTypeName As String, ByVal tableTimeStamp As String)
+    Private Sub PrepareAceTypeforReplace(ByVal logfile As String, ByVal scheduleid As String, ByVal dbName As String, ByRef aceTypeName As String, ByVal tableTimeStamp As String)
         Dim lbd As Boolean
         Dim lcount As Short
         Dim lcon_bl As Object = Nothing

@@ -298,7 +298,7 @@ Partial Friend Class frmManagerExport
             Me.txtStatus.Text = "Collecting permissions..."
             Me.Refresh()
 
-            Me.br(objADORecordsetExport("Report Name").Value, Me.strTaskName, IIf(BackEndDatabase = 0, objExport.DbName("Permission Manager"), objExport.SingleSQLDbName("Permission Manager")), objExport.Gstr_TableTimeStamp, objADORecordsetExport("Export").value)
+            Me.PrepareGrantFolderPermissionsReportEx(objADORecordsetExport("Report Name").Value, Me.strTaskName, IIf(BackEndDatabase = 0, objExport.DbName("Permission Manager"), objExport.SingleSQLDbName("Permission Manager")), objExport.Gstr_TableTimeStamp, objADORecordsetExport("Export").value)
             objProgressBar.Increment()
             .GStr_Tab = Lobj_NTFSPermission.GetReportName(objADORecordsetExport("Report Name").value)
             Lobj_NTFSPermission = Nothing

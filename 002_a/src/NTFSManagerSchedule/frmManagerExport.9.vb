@@ -102,7 +102,7 @@ Partial Friend Class frmManagerExport
         Call PrepareFolderLevelsforRevoke(Str_Category, Str_ReportName, Str_Sharename, strApply_upto_n_level, strApply_only_n_level, strApplyafter_n_level, strApplyLeafNodes, ApplySubdirectories, strlevel, strTabName)
         Call zeScheduleManageRevokeOptions(Str_Category, Str_ReportName, Str_Sharename, strremoveall, strRemovselectedAccount, strRemoveoptionAllAccount, strRemoveoptionselectedAccount,
                 strRemoveallPermissionsEntry, strRemoveselectedPermissionsEntry, strExactMatch, strRemoverorphanedAccount, strTabName, ReplacePermissions)
-        Call bx(Str_Category, Str_ReportName, Str_Sharename, ACEtypes, strTabName)
+        Call PrepareAceTypeforReplace(Str_Category, Str_ReportName, Str_Sharename, ACEtypes, strTabName)
         Call PrepareApplyontoforReplace(Str_Category, Str_ReportName, Str_Sharename, ApplyTo, strApplyonto, strTabName)
         Call PrepareSelectedEntriesforReplace(Str_Category, Str_ReportName, Str_Sharename, ReplacePermissionLists, strTabName)
 
