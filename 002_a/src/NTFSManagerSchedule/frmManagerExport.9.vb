@@ -24,8 +24,8 @@ Partial Friend Class frmManagerExport
 
 
         On Error GoTo Label_Err
-        Dim Blnflag_SuddenBreak As Boolean
-        Dim BlnAllNewSelectedAType As Boolean
+        Dim blnIncludeSubFolders As Boolean
+        Dim blnIncludeFiles As Boolean
 
         Dim ApplySubdirectories As Integer
 
@@ -88,10 +88,10 @@ Partial Friend Class frmManagerExport
             GoTo Label_Exit
         End If
 
-        ' Blnflag_SuddenBreak ends up in ApplySubDirs and BlnAllNewSelectedAType in ApplySubFiles.
+        ' blnIncludeSubFolders ends up in ApplySubDirs and blnIncludeFiles in ApplySubFiles.
         ' The same two flags control the "Apply to sub-folders" and "Include files" log lines
         ' below.
-        Call zeScheduleManageSharedFoldersList(Str_Category, Str_ReportName, Str_Sharename, lstSharedFolders, Blnflag_SuddenBreak, BlnAllNewSelectedAType, strTabName)
+        Call zeScheduleManageSharedFoldersList(Str_Category, Str_ReportName, Str_Sharename, lstSharedFolders, blnIncludeSubFolders, blnIncludeFiles, strTabName)
         Call zeScheduleManageRevokeAccounts(Str_Category, Str_ReportName, Str_Sharename, AccountList, strTabName)
         Call PrepareOrphanedSIDsforRevoke(Str_Category, Str_ReportName, Str_Sharename, ArrayAccountList, strTabName)
         ' The permissions to revoke go to ApplyPermissions and the entry types to SelectedAceTypelist,
@@ -145,8 +145,8 @@ Partial Friend Class frmManagerExport
 
         oPermissionAnalyser.SearchStartStringlist = StartString
         oPermissionAnalyser.SearchEndStringlist = EndString
-        oPermissionAnalyser.ApplySubDirs = Blnflag_SuddenBreak
-        oPermissionAnalyser.ApplySubFiles = BlnAllNewSelectedAType
+        oPermissionAnalyser.ApplySubDirs = blnIncludeSubFolders
+        oPermissionAnalyser.ApplySubFiles = blnIncludeFiles
         oPermissionAnalyser.OrphanedSID = ArrayAccountList
         oPermissionAnalyser.Subfolderlevel = ApplySubdirectories
         oPermissionAnalyser.SelectedAceTypes = ACEtypes
@@ -319,7 +319,7 @@ Partial Friend Class frmManagerExport
             applyList.Add("Revoke only if there is an exact match (objects that have exactly these permissions)")
         End If
 
-        If Blnflag_SuddenBreak Then
+        If blnIncludeSubFolders Then
 
             ValidatorInfo.OpenStream.WriteLine(Space(3) & "Apply to sub-folders")
             applyList.Add("Apply to sub-folders")
@@ -387,7 +387,7 @@ Partial Friend Class frmManagerExport
             applyList.Add("Apply after " & ApplySubdirectories.ToString() & strlevel & " level of sub-folder(s) in the shared folder")
         End If
 
-        If BlnAllNewSelectedAType Then
+        If blnIncludeFiles Then
 
             ValidatorInfo.OpenStream.WriteLine(Space(3) & "Include files present inside folders")
             applyList.Add("Include files present inside folders")
