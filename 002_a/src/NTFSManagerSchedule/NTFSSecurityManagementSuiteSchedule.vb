@@ -39,7 +39,7 @@ Partial Friend Class frmManagerExport
         blnInUse = False
         blnStartFlag = True
         blnRefreshStatus = True
-        intReportCategory = 0
+        intReportCategory = ReportCategory.PERMISSIONS_UNKNOWN
 
         objDH.CheckDb("ViewReport")
 
@@ -162,7 +162,7 @@ Partial Friend Class frmManagerExport
 
         End If
 
-        If intReportCategory = 0 Then
+        If intReportCategory = ReportCategory.PERMISSIONS_UNKNOWN Then
 
             If BackEndDatabase = 0 Then
                 objADORecordsetExport.Open("Select * From tblSchedules Where lcase(TaskName) = " & Quotes(LCase(strTaskName)), objADOConnectionExport, 2, 3)
@@ -188,7 +188,7 @@ Partial Friend Class frmManagerExport
             fennodexProgBar.Visible = True
             LblStatus.Visible = True
 
-        ElseIf intReportCategory = 1 Or intReportCategory = 2 Then
+        ElseIf intReportCategory = ReportCategory.PERMISSIONS_GRANT Or intReportCategory = ReportCategory.PERMISSIONS_REVOKE Then
             txtStatus.Text = ""
             txtFolderName.Text = ""
             txtStatus.Visible = True
