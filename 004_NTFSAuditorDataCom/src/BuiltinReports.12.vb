@@ -95,7 +95,7 @@ Partial Public Class BuiltinReports
                     ' A cancelled login skips the connection attempt, and mblnIsConnected keeps
                     ' its current value.
                     If Not vCoreObject = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled Then
-                        mblnIsConnected = HfayH.HYMIw.ConnectToComputer(_ObjCMConnectionManager, AssignedDomainName, AssignedDomainController, "root\cimv2", mstrUserName, mstrPassword, vInputTable, blnIsGetConnectionObject, MainWindowHandle, EnumerateFolderStatus, blnIsEncryptReport, vUserName, IsLocalMachine)
+                        mblnIsConnected = mFunctions.ConnectToComputer(_ObjCMConnectionManager, AssignedDomainName, AssignedDomainController, "root\cimv2", mstrUserName, mstrPassword, vInputTable, blnIsGetConnectionObject, MainWindowHandle, EnumerateFolderStatus, blnIsEncryptReport, vUserName, IsLocalMachine)
                         ' When blnIsEncryptReport comes back True, the credentials are read again
                         ' from the connection manager, so later steps use what the manager holds.
                         If blnIsEncryptReport = True Then
@@ -552,7 +552,7 @@ Partial Public Class BuiltinReports
         strConstr = CurrentPath("NTFSSABR.ark")
         ' The store is filled only when it has no row at all for the domain. If rows exist but
         ' none is a DC, no refresh happens and the lookup below finds nothing.
-        If Not HfayH.HYMIw.HasData(strSQL, strConstr) Then
+        If Not mFunctions.HasData(strSQL, strConstr) Then
             Dim loADInfo As Object
             loADInfo = CreateObject("NTFSSecSuiteSupport.ARKInfo")
             loADInfo.ErrorLogFileName = CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")

@@ -85,7 +85,7 @@ Partial Public Class BuiltinReports
                 Query = "INSERT INTO " & strTableName & "([Host Name],[SecShareName],[SecFolderName],[SecFolderPath],[User/Group Name],[Effective Permissions],[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) VALUES (?,?,?,?,?,?,?,?,?,?,?,?)"
                 ' This overload opens and closes its own connection for every row. It returns
                 ' False when the connection cannot be opened or the insert fails.
-                If HfayH.HYMIw.OpenOLEDBConnection(Conn, CurrentPath(DatabaseName)) Then
+                If mFunctions.OpenOLEDBConnection(Conn, CurrentPath(DatabaseName)) Then
                     Try
                         Using MDBcmd As New OleDbCommand()
                             MDBcmd.CommandText = Query
@@ -105,7 +105,7 @@ Partial Public Class BuiltinReports
                         bRetValue = False
                     End Try
                 End If
-                HfayH.HYMIw.CloseOLEDBConnection(Conn)
+                mFunctions.CloseOLEDBConnection(Conn)
             Else
                 bRetValue = ServerBasedCircumstances(strTableName, strHostName, ShareFolderName, strSubFolderName, strSubFolderPath, _
                 UserGroupName, strEffectivePermissions, strAccountType, strTypeAssignedFrom, FilteredGroups, strMembers, strMemberType, strNoOfSubGroupMembers, NoOfDirectMembers, bFullPath)
@@ -114,7 +114,7 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFolderSecuirty")
         Finally
-            HfayH.HYMIw.CloseOLEDBConnection(Conn)
+            mFunctions.CloseOLEDBConnection(Conn)
             Conn = Nothing
             vRst = Nothing
             strSharePath = Nothing
@@ -246,7 +246,7 @@ Partial Public Class BuiltinReports
                 strSqlName = "INSERT INTO " & tableName & "([Host Name],[Share Name],[Sub-Folders],[Folder Path],[Owner],[Share Path],[Full Path]) VALUES (?,?,?,?,?,?,?)"
                 Dim Conn As OleDbConnection = Nothing
                 Try
-                    If HfayH.HYMIw.OpenOLEDBConnection(Conn, CurrentPath(DatabaseName)) Then
+                    If mFunctions.OpenOLEDBConnection(Conn, CurrentPath(DatabaseName)) Then
                         Using MDBcmd As New OleDbCommand(strSqlName, Conn)
                             MDBcmd.CommandTimeout = 0
                             ' Seven values fill the seven columns in order. [Share Path] receives
@@ -258,7 +258,7 @@ Partial Public Class BuiltinReports
                         End Using
                     End If
                 Finally
-                    HfayH.HYMIw.CloseOLEDBConnection(Conn)
+                    mFunctions.CloseOLEDBConnection(Conn)
                 End Try
             Else
                 ' strExtraInfo1 and strExtraInfo2 are only passed on for SQL Server. The Access

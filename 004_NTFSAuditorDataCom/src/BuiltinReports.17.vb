@@ -143,9 +143,9 @@ Partial Public Class BuiltinReports
                         locationPath = CreateTrimmedPath(locationPath)
                     End If
                 End If
-                query = "INSERT INTO " & tableName & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Effective Permissions],[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) VALUES (" & HfayH.HYMIw.Quotes(hostName) & "," & HfayH.HYMIw.Quotes(shareName) & "," & HfayH.HYMIw.Quotes(folderName) & "," & HfayH.HYMIw.Quotes(locationPath) & "," & HfayH.HYMIw.Quotes(userGroupName) & "," & HfayH.HYMIw.Quotes(effectivePermissions) & "," & HfayH.HYMIw.Quotes(accountType) & "," & HfayH.HYMIw.Quotes(inheritanceType) & "," & HfayH.HYMIw.Quotes(members) & "," & HfayH.HYMIw.Quotes(memberType) & "," & HfayH.HYMIw.Quotes(subGroupMembers) & "," & HfayH.HYMIw.Quotes(folderPath) & ")"
+                query = "INSERT INTO " & tableName & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Effective Permissions],[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) VALUES (" & mFunctions.Quotes(hostName) & "," & mFunctions.Quotes(shareName) & "," & mFunctions.Quotes(folderName) & "," & mFunctions.Quotes(locationPath) & "," & mFunctions.Quotes(userGroupName) & "," & mFunctions.Quotes(effectivePermissions) & "," & mFunctions.Quotes(accountType) & "," & mFunctions.Quotes(inheritanceType) & "," & mFunctions.Quotes(members) & "," & mFunctions.Quotes(memberType) & "," & mFunctions.Quotes(subGroupMembers) & "," & mFunctions.Quotes(folderPath) & ")"
 
-                If HfayH.HYMIw.OpenOLEDBConnection(connection, CurrentPath(DatabaseName)) = True Then
+                If mFunctions.OpenOLEDBConnection(connection, CurrentPath(DatabaseName)) = True Then
                     Try
                         Using command As New OleDbCommand()
                             With command
@@ -163,7 +163,7 @@ Partial Public Class BuiltinReports
                         returnStatus = False
                     End Try
                 End If
-                HfayH.HYMIw.CloseOLEDBConnection(connection)
+                mFunctions.CloseOLEDBConnection(connection)
             Else
 
                 returnStatus = StoreEffectivePermissionForUserSQL(tableName, hostName, shareName, folderName, folderPath, userGroupName, effectivePermissions, extraInfo1, extraInfo2, accountType, inheritanceType, members, memberType, subGroupMembers, trimLongPath)
@@ -173,7 +173,7 @@ Partial Public Class BuiltinReports
         Finally
             ' This close in Finally also runs on the exception path, so the connection opened
             ' above is released whatever happens.
-            HfayH.HYMIw.CloseOLEDBConnection(connection)
+            mFunctions.CloseOLEDBConnection(connection)
             connection = Nothing
             dbWrite = Nothing
             volumeSerial = Nothing
@@ -202,7 +202,7 @@ Partial Public Class BuiltinReports
                         locationPath = CreateTrimmedPath(locationPath)
                     End If
                 End If
-                query = "INSERT INTO " & tableName & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Effective Permissions],[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) VALUES (" & HfayH.HYMIw.Quotes(hostName) & "," & HfayH.HYMIw.Quotes(shareName) & "," & HfayH.HYMIw.Quotes(folderName) & "," & HfayH.HYMIw.Quotes(locationPath) & "," & HfayH.HYMIw.Quotes(userGroupName) & "," & HfayH.HYMIw.Quotes(effectivePermissions) & "," & HfayH.HYMIw.Quotes(accountType) & "," & HfayH.HYMIw.Quotes(inheritanceType) & "," & HfayH.HYMIw.Quotes(members) & "," & HfayH.HYMIw.Quotes(memberType) & "," & HfayH.HYMIw.Quotes(subGroupMembers) & "," & HfayH.HYMIw.Quotes(folderPath) & ")"
+                query = "INSERT INTO " & tableName & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Effective Permissions],[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) VALUES (" & mFunctions.Quotes(hostName) & "," & mFunctions.Quotes(shareName) & "," & mFunctions.Quotes(folderName) & "," & mFunctions.Quotes(locationPath) & "," & mFunctions.Quotes(userGroupName) & "," & mFunctions.Quotes(effectivePermissions) & "," & mFunctions.Quotes(accountType) & "," & mFunctions.Quotes(inheritanceType) & "," & mFunctions.Quotes(members) & "," & mFunctions.Quotes(memberType) & "," & mFunctions.Quotes(subGroupMembers) & "," & mFunctions.Quotes(folderPath) & ")"
 
                 If connection.State = ConnectionState.Open Then
                     Try
@@ -257,7 +257,7 @@ Partial Public Class BuiltinReports
 
                 ' The table name is qualified with the configured database and the dbo schema, so
                 ' the insert does not depend on the connection's current database.
-                query = "Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & tableName & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Effective Permissions] ,[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) values (" & HfayH.HYMIw.Quotes(hostName) & "," & HfayH.HYMIw.Quotes(shareName) & "," & HfayH.HYMIw.Quotes(folderName) & "," & HfayH.HYMIw.Quotes(locationPath) & "," & HfayH.HYMIw.Quotes(userGroupName) & "," & HfayH.HYMIw.Quotes(effectivePermissions) & "," & HfayH.HYMIw.Quotes(accountType) & "," & HfayH.HYMIw.Quotes(inheritanceType) & "," & HfayH.HYMIw.Quotes(members) & "," & HfayH.HYMIw.Quotes(memberType) & "," & HfayH.HYMIw.Quotes(subGroupMembers) & "," & HfayH.HYMIw.Quotes(folderPath) & ")"
+                query = "Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & tableName & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Effective Permissions] ,[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) values (" & mFunctions.Quotes(hostName) & "," & mFunctions.Quotes(shareName) & "," & mFunctions.Quotes(folderName) & "," & mFunctions.Quotes(locationPath) & "," & mFunctions.Quotes(userGroupName) & "," & mFunctions.Quotes(effectivePermissions) & "," & mFunctions.Quotes(accountType) & "," & mFunctions.Quotes(inheritanceType) & "," & mFunctions.Quotes(members) & "," & mFunctions.Quotes(memberType) & "," & mFunctions.Quotes(subGroupMembers) & "," & mFunctions.Quotes(folderPath) & ")"
 
                 dbWrite = New SqlCommand(query, sqlConnection)
 
@@ -311,7 +311,7 @@ Partial Public Class BuiltinReports
 
                 ' [Share Path] comes from strShareUNCPath, not from a parameter, so that value
                 ' must be set for the current share before this is called.
-                query = "INSERT INTO " & tableName & "([Host Name],[Share Name],[Folder/File Name],[Folder/File Type],[Folder/File Path],[Owner],[Share Path],[Full Path]) VALUES (" & HfayH.HYMIw.Quotes(hostName) & "," & HfayH.HYMIw.Quotes(shareName) & "," & HfayH.HYMIw.Quotes(folderName) & "," & HfayH.HYMIw.Quotes(folderType) & "," & HfayH.HYMIw.Quotes(locationPath) & "," & HfayH.HYMIw.Quotes(ownerName) & "," & HfayH.HYMIw.Quotes(strShareUNCPath) & "," & HfayH.HYMIw.Quotes(fullPath) & ")"
+                query = "INSERT INTO " & tableName & "([Host Name],[Share Name],[Folder/File Name],[Folder/File Type],[Folder/File Path],[Owner],[Share Path],[Full Path]) VALUES (" & mFunctions.Quotes(hostName) & "," & mFunctions.Quotes(shareName) & "," & mFunctions.Quotes(folderName) & "," & mFunctions.Quotes(folderType) & "," & mFunctions.Quotes(locationPath) & "," & mFunctions.Quotes(ownerName) & "," & mFunctions.Quotes(strShareUNCPath) & "," & mFunctions.Quotes(fullPath) & ")"
 
                 returnStatus = ExecuteSQL(CurrentPath(DatabaseName), query, "StoreFileProperties")
             Else

@@ -390,14 +390,14 @@ Partial Public Class BuiltinReports
                 Dim strInsertQuery As String = ""
                 ' Every value goes through Quotes before being joined into the statement text.
                 strInsertQuery = "INSERT INTO " & strTableName & "([TaskName],[Host Name],[Share Name],[Folder/File Name],[Folder/File Path],[Owner],[Share Path],[Full Path]) VALUES (" & _
-                    HfayH.HYMIw.Quotes(ReportName) & "," & _
-                    HfayH.HYMIw.Quotes(strHostName) & "," & _
-                    HfayH.HYMIw.Quotes(strShareName) & "," & _
-                    HfayH.HYMIw.Quotes(strItemName) & "," & _
-                    HfayH.HYMIw.Quotes(strFolderPath) & "," & _
-                    HfayH.HYMIw.Quotes(strOwner) & "," & _
-                    HfayH.HYMIw.Quotes(strShareUNCPath) & "," & _
-                    HfayH.HYMIw.Quotes(strFullPath) & ")"
+                    mFunctions.Quotes(ReportName) & "," & _
+                    mFunctions.Quotes(strHostName) & "," & _
+                    mFunctions.Quotes(strShareName) & "," & _
+                    mFunctions.Quotes(strItemName) & "," & _
+                    mFunctions.Quotes(strFolderPath) & "," & _
+                    mFunctions.Quotes(strOwner) & "," & _
+                    mFunctions.Quotes(strShareUNCPath) & "," & _
+                    mFunctions.Quotes(strFullPath) & ")"
                 StoreSearchProperties = ExecuteSQL(CurrentPath("PowerSearch.dat"), strInsertQuery, "StoreSearchProperties")
             Else
                 StoreSearchProperties = StoreSearchPropertiesInSQL(strTableName, strHostName, strShareName, strItemName, strFullPath, strOwner, strItemType, strPermissions)
@@ -423,18 +423,18 @@ Partial Public Class BuiltinReports
             GetLocationPath(strFullPath, strFolderPath, False)
             ' The connection is opened against "Master", which is why the table name is qualified
             ' with the database from GetSQLDBName.
-            If HfayH.HYMIw.OpenSQLConnection(sqlConn, "Master") Then
+            If mFunctions.OpenSQLConnection(sqlConn, "Master") Then
                 ' There is no column list, so the eight values must match the table's column
                 ' order: task, host, share, item, folder, owner, share path, full path.
                 Dim strInsertQuery As String = "Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & " values (" & _
-                    HfayH.HYMIw.Quotes(ReportName) & "," & _
-                    HfayH.HYMIw.Quotes(strHostName) & "," & _
-                    HfayH.HYMIw.Quotes(strShareName) & "," & _
-                    HfayH.HYMIw.Quotes(strItemName) & "," & _
-                    HfayH.HYMIw.Quotes(strFolderPath) & "," & _
-                    HfayH.HYMIw.Quotes(strOwner) & "," & _
-                    HfayH.HYMIw.Quotes(strShareUNCPath) & "," & _
-                    HfayH.HYMIw.Quotes(strFullPath) & ")"
+                    mFunctions.Quotes(ReportName) & "," & _
+                    mFunctions.Quotes(strHostName) & "," & _
+                    mFunctions.Quotes(strShareName) & "," & _
+                    mFunctions.Quotes(strItemName) & "," & _
+                    mFunctions.Quotes(strFolderPath) & "," & _
+                    mFunctions.Quotes(strOwner) & "," & _
+                    mFunctions.Quotes(strShareUNCPath) & "," & _
+                    mFunctions.Quotes(strFullPath) & ")"
                 sqlCmd = New SqlCommand(strInsertQuery, sqlConn)
                 sqlCmd.ExecuteNonQuery()
                 If Err.Number <> 0 Then
@@ -444,7 +444,7 @@ Partial Public Class BuiltinReports
                 End If
                 StoreSearchPropertiesInSQL = True
             End If
-            HfayH.HYMIw.CloseSQLConnection(sqlConn, True)
+            mFunctions.CloseSQLConnection(sqlConn, True)
         Catch ex As Exception
             StoreSearchPropertiesInSQL = False
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreSearchPropertiesInSQL")

@@ -151,7 +151,7 @@ Partial Public Class BuiltinReports
                     If Not objStatus = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled Then
                         ' blnShowPrompt is True, so the user may be asked for credentials while
                         ' connecting to the domain controller's root\cimv2 namespace.
-                        Me.bStHM = HfayH.HYMIw.ConnectToComputer(xW9ZbZ, AssignedDomainName, AssignedDomainController, "root\cimv2", OnDZoZ, LfNrPZ, objConnection, blnShowPrompt, MainWindowHandle, ConMGRConnectionStatus, blnIsconnect, strMessage, blnIsLocalBinding)
+                        Me.bStHM = mFunctions.ConnectToComputer(xW9ZbZ, AssignedDomainName, AssignedDomainController, "root\cimv2", OnDZoZ, LfNrPZ, objConnection, blnShowPrompt, MainWindowHandle, ConMGRConnectionStatus, blnIsconnect, strMessage, blnIsLocalBinding)
                         If blnIsconnect Then
                             ' The credentials are read back after connecting, so that values
                             ' entered at a prompt are kept for later folders in the same domain.
@@ -297,7 +297,7 @@ Partial Public Class BuiltinReports
 
                     End If
                     If Not objStatus = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled Then
-                        Me.bStHM = HfayH.HYMIw.ConnectToComputer(xW9ZbZ, AssignedDomainName, AssignedDomainController, "root\cimv2", OnDZoZ, LfNrPZ, objConnection, blnShowPrompt, MainWindowHandle, ConMGRConnectionStatus, blnIsconnect, strMessage, blnIsLocalBinding)
+                        Me.bStHM = mFunctions.ConnectToComputer(xW9ZbZ, AssignedDomainName, AssignedDomainController, "root\cimv2", OnDZoZ, LfNrPZ, objConnection, blnShowPrompt, MainWindowHandle, ConMGRConnectionStatus, blnIsconnect, strMessage, blnIsLocalBinding)
                         If blnIsconnect Then
                             If xW9ZbZ.GetConnectionObject(AssignedDomainName, objConnectAs) Then
                                 OnDZoZ = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)

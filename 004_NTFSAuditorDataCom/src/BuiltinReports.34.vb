@@ -89,7 +89,7 @@ Partial Public Class BuiltinReports
             End If
 
             If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                If (HfayH.HYMIw.OpenOLEDBConnection(oleDbConn, CurrentPath(strDatabaseName))) Then
+                If (mFunctions.OpenOLEDBConnection(oleDbConn, CurrentPath(strDatabaseName))) Then
                     daOleDb = New OleDbDataAdapter(strSelectedAccounts, oleDbConn)
                     dsResult = New DataSet()
                     daOleDb.Fill(dsResult, "ResultTable")

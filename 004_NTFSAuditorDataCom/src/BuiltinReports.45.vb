@@ -20,7 +20,7 @@ Imports NTFSSecurityManagementSuiteCommon
 Imports System.DirectoryServices
 Imports System.Threading.Tasks.Dataflow
 Imports System.Threading.Tasks
-Imports HfayH
+Imports NTFSAuditorDataComFunctions
 #End Region
 
 Partial Public Class BuiltinReports

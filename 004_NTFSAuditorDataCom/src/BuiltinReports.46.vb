@@ -98,7 +98,7 @@ Partial Public Class BuiltinReports
 
 
             strsql = "SELECT * FROM [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName & "].dbo." & tableName & " Where 1=2"
-            If HfayH.HYMIw.OpenSQLConnection(objConnetion, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName) Then
+            If mFunctions.OpenSQLConnection(objConnetion, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName) Then
 
 
                 ' Only the value fields are sent as parameters. The database and table names are
@@ -121,7 +121,7 @@ Partial Public Class BuiltinReports
                 ' False.
                 StoreBasicCompareFolderPropertiesInSQL = True
             End If
-            HfayH.HYMIw.CloseSQLConnection(objConnetion, True)
+            mFunctions.CloseSQLConnection(objConnetion, True)
 
 
         Catch ex As Exception
@@ -226,7 +226,7 @@ Partial Public Class BuiltinReports
 
         Try
             strsql = "SELECT * FROM [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName & "].dbo." & tableName & " Where 1=2"
-            If HfayH.HYMIw.OpenSQLConnection(objConnetion, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName) Then
+            If mFunctions.OpenSQLConnection(objConnetion, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName) Then
 
 
                 ' The column list and the @p0..@p11 order must stay aligned with the argument
@@ -245,7 +245,7 @@ Partial Public Class BuiltinReports
 
                 bResult = True
             End If
-            HfayH.HYMIw.CloseSQLConnection(objConnetion, True)
+            mFunctions.CloseSQLConnection(objConnetion, True)
 
 
         Catch ex As Exception
@@ -342,7 +342,7 @@ Partial Public Class BuiltinReports
 
         Try
             strsql = "SELECT * FROM [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName & "].dbo." & tableName & " Where 1=2"
-            If HfayH.HYMIw.OpenSQLConnection(objConnetion, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName) Then
+            If mFunctions.OpenSQLConnection(objConnetion, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName) Then
 
 
                 ' Ten columns and ten placeholders. This table has no Host Name or Share Name
@@ -361,7 +361,7 @@ Partial Public Class BuiltinReports
 
                 bResult = True
             End If
-            HfayH.HYMIw.CloseSQLConnection(objConnetion, True)
+            mFunctions.CloseSQLConnection(objConnetion, True)
 
 
         Catch ex As Exception

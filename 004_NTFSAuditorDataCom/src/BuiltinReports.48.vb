@@ -28,8 +28,8 @@ Partial Public Class BuiltinReports
             ' list.
             intRet = NetUserGetLocalGroups(strServername, strUserName, 0, 1, ptrBuffer, 1024, intEntriesRead, intTotalEntries)
             If intRet = 5 Then 'no access right,limited build-in users 
-                If HfayH.HYMIw.CheckSessionStatus(strServername, IsInteractive) = True Then
-                    If HfayH.HYMIw.IsRegistryAccessAllowed(strServername, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") = True Then
+                If mFunctions.CheckSessionStatus(strServername, IsInteractive) = True Then
+                    If mFunctions.IsRegistryAccessAllowed(strServername, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") = True Then
                         intRet = NetUserGetLocalGroups(strServername, strUserName, 0, 1, ptrBuffer, 1024, intEntriesRead, intTotalEntries)
                         If intRet = 0 Then
                             For It As Integer = 0 To intEntriesRead - 1
@@ -359,8 +359,8 @@ Partial Public Class BuiltinReports
             Dim intTotalEntries As Integer
             intRet = NetGroupGetUsers(ServerName, strGrpName, 0, ptrBuffer, -1, intEntriesRead, intTotalEntries, IntPtr.Zero)
             If intRet = 5 Then
-                If HfayH.HYMIw.CheckSessionStatus(ServerName, IsInteractive) = True Then
-                    If HfayH.HYMIw.IsRegistryAccessAllowed(ServerName, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") = True Then
+                If mFunctions.CheckSessionStatus(ServerName, IsInteractive) = True Then
+                    If mFunctions.IsRegistryAccessAllowed(ServerName, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") = True Then
                         Dim offset As Integer = 0
                         intRet = NetGroupGetUsers(ServerName, GroupName, 0, ptrBuffer, -1, intEntriesRead, intTotalEntries, IntPtr.Zero)
                         If (intRet = 0) Then

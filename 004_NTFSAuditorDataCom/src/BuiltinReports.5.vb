@@ -93,7 +93,7 @@ Partial Public Class BuiltinReports
                     ' The connection attempt is skipped when the connection manager reports the
                     ' login as cancelled.
                     If Not (connectionStatus = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled) Then
-                        m_bStatus = HfayH.HYMIw.ConnectToComputer(m_ConnectionManager, AssignedDomainName, AssignedDomainController, "root\cimv2", m_LoggedinUserName, m_LoggedinPassword, ConnectAsLoggedIn, accCreated, MainWindowHandle, connectStatus, ReturnStatus, accountObject, bIsLocalBinding)
+                        m_bStatus = mFunctions.ConnectToComputer(m_ConnectionManager, AssignedDomainName, AssignedDomainController, "root\cimv2", m_LoggedinUserName, m_LoggedinPassword, ConnectAsLoggedIn, accCreated, MainWindowHandle, connectStatus, ReturnStatus, accountObject, bIsLocalBinding)
 
                         ' After a successful connect, credentials are re-read from the connection
                         ' object so later account status queries use the ones actually accepted.
@@ -447,7 +447,7 @@ Partial Public Class BuiltinReports
                             connectAsObj = Nothing
                         End If
                         If Not (connectionStatus = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled) Then
-                            m_bStatus = HfayH.HYMIw.ConnectToComputer(m_ConnectionManager, AssignedDomainName, AssignedDomainController, "root\cimv2", m_LoggedinUserName, m_LoggedinPassword, ConnectAsLoggedIn, accCreated, MainWindowHandle, connectStatus, ReturnStatus, accountObject, bIsLocalBinding)
+                            m_bStatus = mFunctions.ConnectToComputer(m_ConnectionManager, AssignedDomainName, AssignedDomainController, "root\cimv2", m_LoggedinUserName, m_LoggedinPassword, ConnectAsLoggedIn, accCreated, MainWindowHandle, connectStatus, ReturnStatus, accountObject, bIsLocalBinding)
 
                             If ReturnStatus Then
                                 If m_ConnectionManager.GetConnectionObject(AssignedDomainName, connectedObj) Then

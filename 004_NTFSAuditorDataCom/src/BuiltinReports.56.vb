@@ -332,7 +332,7 @@ SkipSingleFolder1:
                 Case "NTFSSABR8.ark"
                     strFileName = "NTFSSABR9.ark"
             End Select
-            HfayH.HYMIw.CheckDB(CurrentPath(strFileName))
+            mFunctions.CheckDB(CurrentPath(strFileName))
             WriteToLog(0, "Database swapped from " + FileName + " to " + strFileName, DateTime.Now.ToString, "SwapDatabase")
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "SwapDatabase")

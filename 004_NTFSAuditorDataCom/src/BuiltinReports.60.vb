@@ -331,8 +331,8 @@ Partial Public Class BuiltinReports
             ' 5 is the Win32 access-denied code. The call is repeated only if the session and the
             ' remote registry checks both pass; otherwise the group yields no rows.
             If sTATUS = 5 Then
-                If HfayH.HYMIw.CheckSessionStatus(ServerName, IsInteractive) = True Then
-                    If HfayH.HYMIw.IsRegistryAccessAllowed(ServerName, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") = True Then
+                If mFunctions.CheckSessionStatus(ServerName, IsInteractive) = True Then
+                    If mFunctions.IsRegistryAccessAllowed(ServerName, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") = True Then
                         offset = 0
                         ' In this branch user members are reported without looking up their
                         ' account status, so they appear as plain "User".

@@ -9,7 +9,7 @@ Imports System.IO
 
 Imports NTFSSecurityManagementSuiteCommon
 Imports Pelvera.NTFSAuditor.DynamicAccessControl
-Imports NTFSAuditorDataCom.HfayH
+Imports NTFSAuditorDataCom.NTFSAuditorDataComFunctions
 Partial Public Class BuiltinReports
 #Region "Variables And Constants"
 #Region "(Domain) Variables And Constants"

@@ -6,7 +6,7 @@ Imports System.DirectoryServices
 Imports NTFSSecurityManagementSuiteCommon
 Imports System.Text.RegularExpressions
 Imports System.Windows.Forms
-Imports NTFSAuditorDataCom.HfayH
+Imports NTFSAuditorDataCom.NTFSAuditorDataComFunctions
 
 Partial Public Class BuiltinReports
     ''' <summary>
@@ -98,7 +98,7 @@ Partial Public Class BuiltinReports
         Try
             GetLocationPath(strFullFolderPath, strFolderPath, blnTrimPath)
             strSelectQuery = "SELECT * FROM [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & " Where 1=2"
-            If HfayH.HYMIw.OpenSQLConnection(objConnection, ADConnectionManager.GetSQLDBName()) Then
+            If mFunctions.OpenSQLConnection(objConnection, ADConnectionManager.GetSQLDBName()) Then
                 strInsertQuery = "Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & "([Host Name],[SecShareName],[SecFolderName],[SecFolderPath],[User Name],[Security] ,[Inherited],[Apply To],[Access Type],[Account Type],[Members],[Member Type],[Sub-Group Members],[Object Type],[FullFolderPath]) values (@HostName,@SecShareName,@SecFolderName,@SecFolderPath,@UserName,@Security,@Inherited,@ApplyTo,@AccessType,@AccountType,@Members,@MemberType,@SubGroupMembers,@ObjectType,@FullFolderPath)"
                 objCommand = New SqlCommand(strInsertQuery, objConnection)
                 ' A parameter whose Value is Nothing counts as not supplied and makes the insert
@@ -126,7 +126,7 @@ Partial Public Class BuiltinReports
                 End If
                 blnStored = True
             End If
-            HfayH.HYMIw.CloseSQLConnection(objConnection, True)
+            mFunctions.CloseSQLConnection(objConnection, True)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFolderSecurityForSecurityVulnerabilitiesSQL")
         Finally
@@ -152,7 +152,7 @@ Partial Public Class BuiltinReports
             If ADConnectionManager.BackEndDatabase = 0 Then
                 strDatabase = CurrentPath("NTFSSASV.ark")
                 If NTFSSecurityManagementSuiteCommon.mGlob.OpenConnection(objConnection, strDatabase) Then
-                    strQuery = "SELECT * FROM  [tblAccountsList] Where [ReportID]=" & HfayH.HYMIw.Quotes(strReportID)
+                    strQuery = "SELECT * FROM  [tblAccountsList] Where [ReportID]=" & mFunctions.Quotes(strReportID)
                     If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordSet(objRecordset, strQuery, objConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient) Then
                         While Not objRecordset.Eof
                             ' Only the first row seen for an account is kept, and later rows for
@@ -175,7 +175,7 @@ Partial Public Class BuiltinReports
                 If NTFSSecurityManagementSuiteCommon.mGlob.OpenDBConnectionEx(objConnection, strDatabase) Then
                     ' The SQL table name is composed of the configured tables name, the task name,
                     ' the timestamp name and tblAccountsList.
-                    strQuery = "SELECT * FROM  [" & ADConnectionManager.GetSQLTablesName() + BRTaskName + TimeStampName + "tblAccountsList] Where [ReportID]=" & HfayH.HYMIw.Quotes(strReportID)
+                    strQuery = "SELECT * FROM  [" & ADConnectionManager.GetSQLTablesName() + BRTaskName + TimeStampName + "tblAccountsList] Where [ReportID]=" & mFunctions.Quotes(strReportID)
                     If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(objConnection, objRecordset, strQuery) Then
                         While Not objRecordset.Eof
                             If Not dictAccounts.ContainsKey(objRecordset("Account Name").value) Then

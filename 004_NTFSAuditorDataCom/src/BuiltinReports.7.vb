@@ -221,9 +221,9 @@ Partial Public Class BuiltinReports
                 ' database at CurrentPath(DatabaseName); any other value uses SQL Server. If
                 ' neither opens, nothing is written and nothing is logged.
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    blnOleDbOpened = HfayH.HYMIw.OpenOLEDBConnection(oledbConn, CurrentPath(DatabaseName))
+                    blnOleDbOpened = mFunctions.OpenOLEDBConnection(oledbConn, CurrentPath(DatabaseName))
                 Else
-                    blnSqlOpened = HfayH.HYMIw.OpenSQLConnection(sqlConn, ADConnectionManager.GetSQLDBName)
+                    blnSqlOpened = mFunctions.OpenSQLConnection(sqlConn, ADConnectionManager.GetSQLDBName)
                 End If
 
                 If (blnOleDbOpened = True) Or (blnSqlOpened = True) Then
@@ -293,10 +293,10 @@ Partial Public Class BuiltinReports
 
                 If (blnOleDbOpened = True) Or (blnSqlOpened = True) Then
                     If ADConnectionManager.BackEndDatabase = 0 Then
-                        HfayH.HYMIw.CloseOLEDBConnection(oledbConn)
+                        mFunctions.CloseOLEDBConnection(oledbConn)
 
                     Else
-                        HfayH.HYMIw.CloseSQLConnection(sqlConn, False)
+                        mFunctions.CloseSQLConnection(sqlConn, False)
                     End If
                 End If
             End If
@@ -1209,9 +1209,9 @@ Partial Public Class BuiltinReports
                 Dim blnCached As Boolean = False
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    blnOleDbOpened = HfayH.HYMIw.OpenOLEDBConnection(oledbConn, CurrentPath(DatabaseName))
+                    blnOleDbOpened = mFunctions.OpenOLEDBConnection(oledbConn, CurrentPath(DatabaseName))
                 Else
-                    blnSqlOpened = HfayH.HYMIw.OpenSQLConnection(sqlConn, ADConnectionManager.GetSQLDBName)
+                    blnSqlOpened = mFunctions.OpenSQLConnection(sqlConn, ADConnectionManager.GetSQLDBName)
                 End If
 
                 If (blnOleDbOpened = True) Or (blnSqlOpened = True) Then
@@ -1266,10 +1266,10 @@ Partial Public Class BuiltinReports
 
                 If (blnOleDbOpened = True) Or (blnSqlOpened = True) Then
                     If ADConnectionManager.BackEndDatabase = 0 Then
-                        HfayH.HYMIw.CloseOLEDBConnection(oledbConn)
+                        mFunctions.CloseOLEDBConnection(oledbConn)
 
                     Else
-                        HfayH.HYMIw.CloseSQLConnection(sqlConn, False)
+                        mFunctions.CloseSQLConnection(sqlConn, False)
                     End If
                 End If
             End If

@@ -188,7 +188,7 @@ Partial Public Class BuiltinReports
                         End If
                         ' If the login was cancelled, no connection is attempted.
                         If Not (loginStatus = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled) Then
-                            bStHM = HfayH.HYMIw.ConnectToComputer(xW9ZbZ, AssignedDomainName, AssignedDomainController, "root\cimv2", OnDZoZ, LfNrPZ, connectionObject, connectFlag, MainWindowHandle, connectionStatus, credentialsChanged, connectionContext, isLocalBinding)
+                            bStHM = mFunctions.ConnectToComputer(xW9ZbZ, AssignedDomainName, AssignedDomainController, "root\cimv2", OnDZoZ, LfNrPZ, connectionObject, connectFlag, MainWindowHandle, connectionStatus, credentialsChanged, connectionContext, isLocalBinding)
                             ' The connection step may replace the credentials, so they are read
                             ' again from the connection manager.
                             If credentialsChanged = True Then

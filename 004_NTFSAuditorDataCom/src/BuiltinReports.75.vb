@@ -10,7 +10,7 @@ Imports System.Security.AccessControl
 Imports System.Data.SqlClient
 Imports NTFSSecurityManagementSuiteCommon.mGlob
 Imports System.Windows.Forms
-Imports HfayH
+Imports NTFSAuditorDataComFunctions
 
 Partial Public Class BuiltinReports
 
@@ -249,7 +249,7 @@ Partial Public Class BuiltinReports
 
             strMainQuery = "SELECT * FROM [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName() & "].dbo." & strDataTable & " Where 1=2"
 
-            If HYMIw.OpenSQLConnection(connect2, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName()) Then
+            If mFunctions.OpenSQLConnection(connect2, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName()) Then
                 strquery = "Insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName() & "].dbo." & strDataTable & "([Host Name],[SecShareName],[SecFolderName],[SecFolderPath],[User/Group Name],[Effective Permissions] ,[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[Object Type]) values (@p0,@p1,@p2,@p3,@p4,@p5,@p6,@p7,@p8,@p9,@p10,@p11 )"
                 contact2 = New SqlCommand(strquery, connect2)
                 Dim values() As String = {strServerName, strShareName, strFolderName, strDBName, strTrustee, strEffectivePermission, straccounttype, strInheritanceTypeOfAce, strMembers, strType, strSubGroupmembers, sAllowAts}
@@ -270,7 +270,7 @@ Partial Public Class BuiltinReports
                 ' returns False without logging anything in this function.
                 strreply = True
             End If
-            HYMIw.CloseSQLConnection(connect2, True)
+            mFunctions.CloseSQLConnection(connect2, True)
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFolderSecurityForEffectiveAccessInVulnerabilitiesSQL")

@@ -542,7 +542,7 @@ Partial Public Class BuiltinReports
                         'name and password there will be no requirement for using
                         'the thread.Calling without thread will avoid confusion
                         'on whether the connection has been successful.
-                        bStHM = HfayH.HYMIw.ConnectToComputer(xW9ZbZ, AssignedDomainName, AssignedDomainController, "root\cimv2", OnDZoZ, LfNrPZ, _
+                        bStHM = mFunctions.ConnectToComputer(xW9ZbZ, AssignedDomainName, AssignedDomainController, "root\cimv2", OnDZoZ, LfNrPZ, _
                                                                 cachedConnection, loginCanceled, MainWindowHandle, connStatus, loadLocalBinding, commandType, isLocalBinding)
                     End If
 
@@ -581,7 +581,7 @@ Partial Public Class BuiltinReports
                 dcList = New List(Of String)
 
                 'get list of dcs for domains
-                dcList = HfayH.HYMIw.EnumerateDCsFromDomain(domainName, OnDZoZ, LfNrPZ, errorInfo)
+                dcList = mFunctions.EnumerateDCsFromDomain(domainName, OnDZoZ, LfNrPZ, errorInfo)
 
                 If Not IsNothing(errorInfo) Then
                     ' The error is only logged; processing continues with whatever list was
@@ -598,7 +598,7 @@ Partial Public Class BuiltinReports
                     For Each dc As String In dcList
                         ' The order of dcList decides which controller is used. Once one
                         ' accepts the connection, the rest are never tried.
-                        If HfayH.HYMIw.OpenLDAPConnectionEx(dc, OnDZoZ, LfNrPZ, isLocalBinding) Then
+                        If mFunctions.OpenLDAPConnectionEx(dc, OnDZoZ, LfNrPZ, isLocalBinding) Then
                             dcName = dc
                             AssignedDomainController = dc
                             Exit For

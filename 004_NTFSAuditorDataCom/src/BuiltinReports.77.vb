@@ -45,7 +45,7 @@ Partial Public Class BuiltinReports
                 If Not (credsInDLL = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled) Then
 
                     If Not (credsInDLL = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusConnected) Then
-                        domainResult = HfayH.HYMIw.ConnectToComputer(connectionManager, domainName, strDCIPAddress, "root\cimv2", strLoginName, strLoginPassword, connectAsContext, isLocalDomain, MainWindowHandle, connectionStatus, domainCredsFailed, connectionObject, blnIsLocalBind)
+                        domainResult = mFunctions.ConnectToComputer(connectionManager, domainName, strDCIPAddress, "root\cimv2", strLoginName, strLoginPassword, connectAsContext, isLocalDomain, MainWindowHandle, connectionStatus, domainCredsFailed, connectionObject, blnIsLocalBind)
                     End If
 
                     If domainCredsFailed Then
@@ -85,14 +85,14 @@ Partial Public Class BuiltinReports
 
                 Dim newDomName As Object = Nothing
                 Dim domControllersList As New List(Of String)
-                domControllersList = HfayH.HYMIw.EnumerateDCsFromDomain(domainName, strLoginName, strLoginPassword, newDomName)
+                domControllersList = mFunctions.EnumerateDCsFromDomain(domainName, strLoginName, strLoginPassword, newDomName)
                 If Not (IsNothing(newDomName)) Then WriteToLog(newDomName(0), newDomName(1), "Built-in Reports", "GetDCForDomain")
 
                 If (domControllersList.Count = 0) Then
                     WriteToLog(0, "DC count is zero for domain = " + domainName, "Built-in Reports", "GetDCForDomain")
                 Else
                     For Each strDomainDC In domControllersList
-                        If HfayH.HYMIw.OpenLDAPConnectionEx(strDomainDC, strLoginName, strLoginPassword, blnIsLocalBind) Then
+                        If mFunctions.OpenLDAPConnectionEx(strDomainDC, strLoginName, strLoginPassword, blnIsLocalBind) Then
                             strDCIPAddress = strDomainDC
                             AssignedDomainController = strDomainDC
                             Exit For
@@ -152,8 +152,8 @@ Partial Public Class BuiltinReports
                 End If
             Else
                 If conn1.State = ConnectionState.Open Then
-                    query = "Insert into [" + NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName() & "].dbo." + tblname + " values (" + HfayH.HYMIw.Quotes(hostname) + "," + HfayH.HYMIw.Quotes(Domain) + "," + HfayH.HYMIw.Quotes(Owner) + "," & _
-                             HfayH.HYMIw.Quotes(FullFolderPath) + "," + HfayH.HYMIw.Quotes(Size) + "," + HfayH.HYMIw.Quotes(DBQueryCreateTime) + "," + HfayH.HYMIw.Quotes(SharedResourcePath) + ")"
+                    query = "Insert into [" + NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName() & "].dbo." + tblname + " values (" + mFunctions.Quotes(hostname) + "," + mFunctions.Quotes(Domain) + "," + mFunctions.Quotes(Owner) + "," & _
+                             mFunctions.Quotes(FullFolderPath) + "," + mFunctions.Quotes(Size) + "," + mFunctions.Quotes(DBQueryCreateTime) + "," + mFunctions.Quotes(SharedResourcePath) + ")"
 
                     Try
                         Using cmd1 As New SqlCommand
@@ -219,7 +219,7 @@ Partial Public Class BuiltinReports
                 End If
             Else
                 If conn1.State = ConnectionState.Open Then
-                    strQuery = "Insert into [" + NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName() + "].dbo." + table + "([Host Name],[SecShareName],[SecFolderName],[SecFolderPath],[User Name],[Security] ,[Inherited],[Apply To],[Access Type],[SID],[Account Type],[Member of],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) values (" + HfayH.HYMIw.Quotes(HostName) + "," + HfayH.HYMIw.Quotes(SharePath) + "," + HfayH.HYMIw.Quotes(FolderPath) + "," + HfayH.HYMIw.Quotes(strFullFolderPath) + "," + HfayH.HYMIw.Quotes(StrUserName) + "," + HfayH.HYMIw.Quotes(Security) + "," + HfayH.HYMIw.Quotes(Inherited) + "," + HfayH.HYMIw.Quotes(AppliesTo) + "," + HfayH.HYMIw.Quotes(AccessType) + "," + HfayH.HYMIw.Quotes(strsid) + "," + HfayH.HYMIw.Quotes(AccountType) + "," + HfayH.HYMIw.Quotes(MemberOf) + "," + HfayH.HYMIw.Quotes(Members) + "," + HfayH.HYMIw.Quotes(MemberType) + "," + HfayH.HYMIw.Quotes(SubGroupMembers) + "," + HfayH.HYMIw.Quotes(FullFolderPath) + ")"
+                    strQuery = "Insert into [" + NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName() + "].dbo." + table + "([Host Name],[SecShareName],[SecFolderName],[SecFolderPath],[User Name],[Security] ,[Inherited],[Apply To],[Access Type],[SID],[Account Type],[Member of],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) values (" + mFunctions.Quotes(HostName) + "," + mFunctions.Quotes(SharePath) + "," + mFunctions.Quotes(FolderPath) + "," + mFunctions.Quotes(strFullFolderPath) + "," + mFunctions.Quotes(StrUserName) + "," + mFunctions.Quotes(Security) + "," + mFunctions.Quotes(Inherited) + "," + mFunctions.Quotes(AppliesTo) + "," + mFunctions.Quotes(AccessType) + "," + mFunctions.Quotes(strsid) + "," + mFunctions.Quotes(AccountType) + "," + mFunctions.Quotes(MemberOf) + "," + mFunctions.Quotes(Members) + "," + mFunctions.Quotes(MemberType) + "," + mFunctions.Quotes(SubGroupMembers) + "," + mFunctions.Quotes(FullFolderPath) + ")"
 
                     Try
                         Using cmd1 As New SqlCommand
@@ -265,7 +265,7 @@ Partial Public Class BuiltinReports
                     End If
                 End If
                 If conn.State = ConnectionState.Open Then
-                    strQuery = "INSERT INTO " & table & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User Name],[Security],[Inherited],[Apply To],[Access Type],[SID],[Account Type],[Member of],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) VALUES (" & HfayH.HYMIw.Quotes(HostName) & "," & HfayH.HYMIw.Quotes(SharePath) & "," & HfayH.HYMIw.Quotes(StrFileName) & "," & HfayH.HYMIw.Quotes(strFullFolderPath) & "," & HfayH.HYMIw.Quotes(StrUserName) & "," & HfayH.HYMIw.Quotes(Security) & "," & HfayH.HYMIw.Quotes(Inherited) & "," & HfayH.HYMIw.Quotes(AppliesTo) & "," & HfayH.HYMIw.Quotes(AccessType) & "," & HfayH.HYMIw.Quotes(strsid) & "," & HfayH.HYMIw.Quotes(AccountType) & "," & HfayH.HYMIw.Quotes(MemberOf) & "," & HfayH.HYMIw.Quotes(Members) & "," & HfayH.HYMIw.Quotes(MemberType) & "," & HfayH.HYMIw.Quotes(SubGroupMembers) & "," & HfayH.HYMIw.Quotes(FullFolderPath) & ")"
+                    strQuery = "INSERT INTO " & table & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User Name],[Security],[Inherited],[Apply To],[Access Type],[SID],[Account Type],[Member of],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) VALUES (" & mFunctions.Quotes(HostName) & "," & mFunctions.Quotes(SharePath) & "," & mFunctions.Quotes(StrFileName) & "," & mFunctions.Quotes(strFullFolderPath) & "," & mFunctions.Quotes(StrUserName) & "," & mFunctions.Quotes(Security) & "," & mFunctions.Quotes(Inherited) & "," & mFunctions.Quotes(AppliesTo) & "," & mFunctions.Quotes(AccessType) & "," & mFunctions.Quotes(strsid) & "," & mFunctions.Quotes(AccountType) & "," & mFunctions.Quotes(MemberOf) & "," & mFunctions.Quotes(Members) & "," & mFunctions.Quotes(MemberType) & "," & mFunctions.Quotes(SubGroupMembers) & "," & mFunctions.Quotes(FullFolderPath) & ")"
                     Try
                         Using cmd As New OleDbCommand
                             With cmd
@@ -284,7 +284,7 @@ Partial Public Class BuiltinReports
                 End If
             Else
                 If conn1.State = ConnectionState.Open Then
-                    strQuery = "Insert into [" + NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName() + "].dbo." + table + "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User Name],[Security] ,[Inherited],[Apply To],[Access Type],[SID],[Account Type],[Member of],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) values (" + HfayH.HYMIw.Quotes(HostName) + "," + HfayH.HYMIw.Quotes(SharePath) + "," + HfayH.HYMIw.Quotes(StrFileName) + "," + HfayH.HYMIw.Quotes(strFullFolderPath) + "," + HfayH.HYMIw.Quotes(StrUserName) + "," + HfayH.HYMIw.Quotes(Security) + "," + HfayH.HYMIw.Quotes(Inherited) + "," + HfayH.HYMIw.Quotes(AppliesTo) + "," + HfayH.HYMIw.Quotes(AccessType) + "," + HfayH.HYMIw.Quotes(strsid) + "," + HfayH.HYMIw.Quotes(AccountType) + "," + HfayH.HYMIw.Quotes(MemberOf) + "," + HfayH.HYMIw.Quotes(Members) + "," + HfayH.HYMIw.Quotes(MemberType) + "," + HfayH.HYMIw.Quotes(SubGroupMembers) + "," + HfayH.HYMIw.Quotes(FullFolderPath) + ")"
+                    strQuery = "Insert into [" + NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName() + "].dbo." + table + "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User Name],[Security] ,[Inherited],[Apply To],[Access Type],[SID],[Account Type],[Member of],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) values (" + mFunctions.Quotes(HostName) + "," + mFunctions.Quotes(SharePath) + "," + mFunctions.Quotes(StrFileName) + "," + mFunctions.Quotes(strFullFolderPath) + "," + mFunctions.Quotes(StrUserName) + "," + mFunctions.Quotes(Security) + "," + mFunctions.Quotes(Inherited) + "," + mFunctions.Quotes(AppliesTo) + "," + mFunctions.Quotes(AccessType) + "," + mFunctions.Quotes(strsid) + "," + mFunctions.Quotes(AccountType) + "," + mFunctions.Quotes(MemberOf) + "," + mFunctions.Quotes(Members) + "," + mFunctions.Quotes(MemberType) + "," + mFunctions.Quotes(SubGroupMembers) + "," + mFunctions.Quotes(FullFolderPath) + ")"
                     Try
                         Using cmd1 As New SqlCommand
                             With cmd1

@@ -48,7 +48,7 @@ Partial Public Class BuiltinReports
         blnResult = True
         Dim cnn As OleDbConnection = Nothing
         Try
-            If HfayH.HYMIw.OpenOLEDBConnection(cnn, strConnection) Then
+            If mFunctions.OpenOLEDBConnection(cnn, strConnection) Then
                 Using objCommand = New OleDbCommand()
                     objCommand.CommandText = strCommand
                     objCommand.Connection = cnn
@@ -59,7 +59,7 @@ Partial Public Class BuiltinReports
                 End Using
 
             End If
-            HfayH.HYMIw.CloseOLEDBConnection(cnn)
+            mFunctions.CloseOLEDBConnection(cnn)
         Catch ex As Exception
             WriteToLog(Err.Number(), ex.Message, "Built-in Reports", "ExecMDBQuery- " & dbName)
             blnResult = False

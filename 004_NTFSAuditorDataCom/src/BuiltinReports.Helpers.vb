@@ -193,7 +193,7 @@ Partial Public Class BuiltinReports
         Dim sqlConn As SqlClient.SqlConnection = Nothing
         If String.IsNullOrEmpty(strRows) Then Exit Sub
         Try
-            If HfayH.HYMIw.OpenSQLConnection(sqlConn, ADConnectionManager.GetSQLDBName()) Then
+            If mFunctions.OpenSQLConnection(sqlConn, ADConnectionManager.GetSQLDBName()) Then
                 For Each strRow As String In strRows.Split(";"c)
                     Dim arrValues As String() = strRow.Split(CChar(vbTab))
                     If arrValues.Length < 13 Then Continue For
@@ -209,7 +209,7 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "WriteBulkEffectivePermissionAsSQLServer")
         Finally
-            HfayH.HYMIw.CloseSQLConnection(sqlConn, True)
+            mFunctions.CloseSQLConnection(sqlConn, True)
         End Try
     End Sub
 
@@ -368,7 +368,7 @@ Partial Public Class BuiltinReports
     Private Function ExecuteSQL(ByVal strDatabase As String, ByVal strSQL As String, ByVal strFunctionName As String, ByVal ParamArray arrValues() As String) As Boolean
         Dim Conn As OleDbConnection = Nothing
         Try
-            If HfayH.HYMIw.OpenOLEDBConnection(Conn, strDatabase) Then
+            If mFunctions.OpenOLEDBConnection(Conn, strDatabase) Then
                 Using MDBcmd As New OleDbCommand(strSQL, Conn)
                     AddTextParameters(MDBcmd, arrValues)
                     MDBcmd.ExecuteNonQuery()
@@ -378,7 +378,7 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", strFunctionName)
         Finally
-            HfayH.HYMIw.CloseOLEDBConnection(Conn)
+            mFunctions.CloseOLEDBConnection(Conn)
         End Try
         Return False
     End Function
@@ -541,11 +541,11 @@ Partial Public Class BuiltinReports
     Private Function WriteOnSQLConnection(ByVal strDatabase As String, ByVal strFunctionName As String, ByVal fnWrite As Func(Of SqlClient.SqlConnection, Boolean)) As Boolean
         Dim ConnSql As SqlClient.SqlConnection = Nothing
         Try
-            If HfayH.HYMIw.OpenSQLConnection(ConnSql, strDatabase) Then Return fnWrite(ConnSql)
+            If mFunctions.OpenSQLConnection(ConnSql, strDatabase) Then Return fnWrite(ConnSql)
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", strFunctionName)
         Finally
-            HfayH.HYMIw.CloseSQLConnection(ConnSql, True)
+            mFunctions.CloseSQLConnection(ConnSql, True)
         End Try
         Return False
     End Function
@@ -1068,7 +1068,7 @@ Partial Public Class BuiltinReports
     Private Sub StoreEffectivePermissionFOLDERFILEAccessUpdate(ByVal strReportId As String, ByVal strMemberSids As String)
         Dim Conn As OleDbConnection = Nothing
         Try
-            If HfayH.HYMIw.OpenOLEDBConnection(Conn, CurrentPath(DatabaseName)) Then
+            If mFunctions.OpenOLEDBConnection(Conn, CurrentPath(DatabaseName)) Then
                 Using MDBcmd As New OleDbCommand("UPDATE " & MtFKiZ & " SET [Members] = ? WHERE [Members] IS NULL OR [Members] = ''", Conn)
                     AddTextParameters(MDBcmd, strMemberSids)
                     MDBcmd.ExecuteNonQuery()
@@ -1077,7 +1077,7 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "StoreEffectivePermissionFOLDERFILEAccessUpdate")
         Finally
-            HfayH.HYMIw.CloseOLEDBConnection(Conn)
+            mFunctions.CloseOLEDBConnection(Conn)
         End Try
     End Sub
 
@@ -1569,21 +1569,21 @@ Partial Public Class BuiltinReports
         Try
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Dim Conn As OleDbConnection = Nothing
-                If Not HfayH.HYMIw.OpenOLEDBConnection(Conn, CurrentPath(DatabaseName)) Then Return False
+                If Not mFunctions.OpenOLEDBConnection(Conn, CurrentPath(DatabaseName)) Then Return False
                 Using MDBcmd As New OleDbCommand("INSERT INTO " & strTableName & " (" & strColumns & ") VALUES (" & strQuery & ")", Conn)
                     AddTextParameters(MDBcmd, strValues)
                     MDBcmd.ExecuteNonQuery()
                 End Using
-                HfayH.HYMIw.CloseOLEDBConnection(Conn)
+                mFunctions.CloseOLEDBConnection(Conn)
             Else
                 Dim sqlConn As New SqlClient.SqlConnection()
-                If Not HfayH.HYMIw.OpenSQLConnection(sqlConn, "Master") Then Return False
+                If Not mFunctions.OpenSQLConnection(sqlConn, "Master") Then Return False
                 strQuery = String.Join(",", Enumerable.Range(0, strValues.Length).Select(Function(i) "@p" & i))
                 Using sqlCmd As New SqlClient.SqlCommand("INSERT INTO [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & " (" & strColumns & ") VALUES (" & strQuery & ")", sqlConn)
                     AddTextParameters(sqlCmd, strValues)
                     sqlCmd.ExecuteNonQuery()
                 End Using
-                HfayH.HYMIw.CloseSQLConnection(sqlConn, True)
+                mFunctions.CloseSQLConnection(sqlConn, True)
             End If
             Return True
         Catch ex As Exception

@@ -1063,7 +1063,7 @@ L0:
         ' The machine name is prefixed with two backslashes to form a UNC-style server name. The
         ' status key is passed as both the key and the second key argument. The last argument is
         ' the one-letter mode chosen just above.
-        HfayH.HYMIw.SetReportStatus("\\" & Me.mstrMachineName, Me.mstrStatusKey, Me.mstrStatusKey, Me.mstrStatusText, reportAsDACMode)
+        mFunctions.SetReportStatus("\\" & Me.mstrMachineName, Me.mstrStatusKey, Me.mstrStatusKey, Me.mstrStatusText, reportAsDACMode)
 
 ' L0 is reached both on the normal path and after an error has been logged. Code placed here
 ' therefore runs in both cases.

@@ -10,8 +10,8 @@ Imports System.DirectoryServices
 Imports System.Windows.Forms
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
-Namespace Global.HfayH
-Module HYMIw
+Namespace Global.NTFSAuditorDataComFunctions
+Module mFunctions
 #Region "TYPES AND ENUMS"
     ''' <summary>
     ''' Each value is a single bit, so types combine with Or into one mask. Workstation Or Server,
