@@ -581,12 +581,12 @@ Partial Public Class BuiltinReports
                         GetGroupTypeFromPath(AdminsgroupPath, GroupType)
                         ' A GroupType of 2 skips the ismember check, and the result stays False.
                         If GroupType <> 2 Then
-                            ' With yASZeZ True the entry binds under the current security context.
-                            ' Otherwise OnDZoZ and LfNrPZ are passed as user name and password.
-                            If yASZeZ Then
+                            ' With mblnHasRights True the entry binds under the current security context.
+                            ' Otherwise mstrDomainUserName and mstrDomainPassword are passed as user name and password.
+                            If mblnHasRights Then
                                 ds = New DirectoryEntry(AdminsgroupPath)
                             Else
-                                ds = New DirectoryEntry(AdminsgroupPath, OnDZoZ, LfNrPZ)
+                                ds = New DirectoryEntry(AdminsgroupPath, mstrDomainUserName, mstrDomainPassword)
                             End If
                             ' ismember is called through ADSI on the group object. Exit Try still
                             ' runs the Finally block before returning.

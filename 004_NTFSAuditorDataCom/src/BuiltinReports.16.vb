@@ -126,12 +126,12 @@ Partial Public Class BuiltinReports
                 strGroupName = Trim(strGroupName.Replace("BUILTIN", ""))
             End If
 
-            ' When yASZeZ is True the bind uses the running process's identity; otherwise the
+            ' When mblnHasRights is True the bind uses the running process's identity; otherwise the
             ' user name and password from ShowConnectAsDialog are used.
-            If yASZeZ = True Then
+            If mblnHasRights = True Then
                 objDirectoryEntry = New DirectoryEntry(strADsPath & AssignedDomainController)
             Else
-                objDirectoryEntry = New DirectoryEntry(strADsPath & AssignedDomainController, OnDZoZ, LfNrPZ)
+                objDirectoryEntry = New DirectoryEntry(strADsPath & AssignedDomainController, mstrDomainUserName, mstrDomainPassword)
             End If
 
             Try
@@ -193,10 +193,10 @@ Partial Public Class BuiltinReports
         Dim strErrDescription As String = String.Empty
         Try
             strUserName = i_strUserName
-            If yASZeZ = True Then
+            If mblnHasRights = True Then
                 objDirectoryEntry = New DirectoryEntry(strADsPath & AssignedDomainController)
             Else
-                objDirectoryEntry = New DirectoryEntry(strADsPath & AssignedDomainController, OnDZoZ, LfNrPZ)
+                objDirectoryEntry = New DirectoryEntry(strADsPath & AssignedDomainController, mstrDomainUserName, mstrDomainPassword)
 
             End If
             If objDirectoryEntry IsNot Nothing Then
@@ -353,15 +353,15 @@ Partial Public Class BuiltinReports
                 Dim Windomain As String = String.Empty
                 Dim entry As New DirectoryEntry("WinNT://" & strServerName, strUserName1, strPassword1)
                 ' Reading Guid forces a bind to the server with the entered credentials. A
-                ' rejected logon throws here, so the ByRef outputs, OnDZoZ and LfNrPZ stay
+                ' rejected logon throws here, so the ByRef outputs, mstrDomainUserName and mstrDomainPassword stay
                 ' unchanged, ConfirmCredentials is skipped and the function returns False.
                 Windomain = entry.Guid.ToString
 
                 blnSucceeded = True
                 EntredUsername = strUserName1
                 EnteredPassword = strPassword1
-                OnDZoZ = strUserName1
-                LfNrPZ = strPassword1
+                mstrDomainUserName = strUserName1
+                mstrDomainPassword = strPassword1
 
                 ' EXPECT_CONFIRMATION defers saving the credential until this call, which is
                 ' reached only after the bind above succeeded.

@@ -431,9 +431,9 @@ Partial Public Class BuiltinReports
                 End If
                 If Not VB.IsNothing(dcInfo) Then
                     AssignedDomainController = dcInfo.DCName
-                    OnDZoZ = dcInfo.UserName
-                    LfNrPZ = dcInfo.Password
-                    yASZeZ = dcInfo.IsHasRights
+                    mstrDomainUserName = dcInfo.UserName
+                    mstrDomainPassword = dcInfo.Password
+                    mblnHasRights = dcInfo.IsHasRights
                 Else
 
 
@@ -448,7 +448,7 @@ Partial Public Class BuiltinReports
                             ' The key is upper-cased so the same domain given in a different case
                             ' reuses this entry. The entry records the current user name, password
                             ' and rights flag.
-                            gf.Add(strDomainName.ToUpper, New DomainDCInfo With {.DomainName = strDomainName, .DCName = AssignedDomainController, .UserName = OnDZoZ, .Password = LfNrPZ, .IsHasRights = yASZeZ})
+                            gf.Add(strDomainName.ToUpper, New DomainDCInfo With {.DomainName = strDomainName, .DCName = AssignedDomainController, .UserName = mstrDomainUserName, .Password = mstrDomainPassword, .IsHasRights = mblnHasRights})
                         End If
                     End If
 
@@ -461,10 +461,10 @@ Partial Public Class BuiltinReports
                     If Not String.IsNullOrEmpty(accountADsPath) Then
                         ' When the rights flag is set, the status query passes no explicit
                         ' credentials. Otherwise it uses the stored user name and password.
-                        If yASZeZ Then
+                        If mblnHasRights Then
                             accountStatusObject = New AccountObjectStatus(accountADsPath, "", "", False, Nothing, Nothing)
                         Else
-                            accountStatusObject = New AccountObjectStatus(accountADsPath, OnDZoZ, LfNrPZ, False, Nothing, Nothing)
+                            accountStatusObject = New AccountObjectStatus(accountADsPath, mstrDomainUserName, mstrDomainPassword, False, Nothing, Nothing)
                         End If
 
                         ' An empty status is reported as Active. For example, a status of

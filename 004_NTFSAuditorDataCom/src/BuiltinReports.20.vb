@@ -166,10 +166,10 @@ Partial Public Class BuiltinReports
             ' has already been recorded as visited.
             If Not (fsTfN) Then
                 'Bind to active directory
-                If yASZeZ Then
+                If mblnHasRights Then
                     userDirectoryEntry = New DirectoryServices.DirectoryEntry(strRoot)
                 Else
-                    userDirectoryEntry = New DirectoryServices.DirectoryEntry(strRoot, OnDZoZ, LfNrPZ)
+                    userDirectoryEntry = New DirectoryServices.DirectoryEntry(strRoot, mstrDomainUserName, mstrDomainPassword)
                 End If
                 ' Create a DirectorySearcher object.
                 userDirectorySearcher = New DirectoryServices.DirectorySearcher(userDirectoryEntry, "(&(objectClass=group))")

@@ -11,15 +11,15 @@ Partial Public Class BuiltinReports
     ''' Hold the user name and password read from the connection manager. They stay on the instance
     ''' between folders and are cleared only when a domain name is given.
     ''' </summary>
-    Private OnDZoZ As String
-    Private LfNrPZ As String
+    Private mstrDomainUserName As String
+    Private mstrDomainPassword As String
     Private fsTfN As Boolean
     Private ep As String
-    Private xW9ZbZ As ConnectionManager
+    Private mobjDomainConnectionManager As ConnectionManager
     Private YLHfmZ As String
     Private MtFKiZ As String
-    Private yASZeZ As Boolean
-    Private bStHM As Boolean
+    Private mblnHasRights As Boolean
+    Private mblnDomainConnected As Boolean
 #End Region
 
 
@@ -110,8 +110,8 @@ Partial Public Class BuiltinReports
                     AssignedDomainName = XstrDomainName
                     ' Credentials are cleared here so that a login for another domain is not
                     ' reused for this one.
-                    OnDZoZ = String.Empty
-                    LfNrPZ = String.Empty
+                    mstrDomainUserName = String.Empty
+                    mstrDomainPassword = String.Empty
                     ' This is a late-bound COM call, so the argument types are only checked at run
                     ' time.
                     Call .GetDCName(XstrDomainName, objComputer, AssignedDomainController)
@@ -132,42 +132,42 @@ Partial Public Class BuiltinReports
             ' user has rights.
             If IsInteractive = "Y" Then
                 If Not String.IsNullOrEmpty(AssignedDomainName) Then
-                    ADConnectionManager.GetUserNamePasswordForDomain(AssignedDomainName, OnDZoZ, LfNrPZ)
+                    ADConnectionManager.GetUserNamePasswordForDomain(AssignedDomainName, mstrDomainUserName, mstrDomainPassword)
                     blnIsLocalBinding = ADConnectionManager.IsLocalBinding
                 End If
                 ' VB And does not short-circuit, so HasRights("") is always evaluated. A
                 ' connection is attempted only when the user lacks rights and no stored user name
                 ' or password exists.
-                If HasRights("") = False And String.IsNullOrEmpty(OnDZoZ) = True And String.IsNullOrEmpty(LfNrPZ) = True Then
+                If HasRights("") = False And String.IsNullOrEmpty(mstrDomainUserName) = True And String.IsNullOrEmpty(mstrDomainPassword) = True Then
                     ' The status is read before any new connection attempt, so the check below
                     ' sees the state left by earlier attempts.
-                    objStatus = xW9ZbZ.GetConnectionStatus(AssignedDomainName)
+                    objStatus = mobjDomainConnectionManager.GetConnectionStatus(AssignedDomainName)
                     objConnectInfo = Nothing
-                    If xW9ZbZ.GetConnectionObject(AssignedDomainName, objConnectInfo) Then
-                        OnDZoZ = objConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
-                        LfNrPZ = objConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
+                    If mobjDomainConnectionManager.GetConnectionObject(AssignedDomainName, objConnectInfo) Then
+                        mstrDomainUserName = objConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                        mstrDomainPassword = objConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                         objConnectInfo = Nothing
                     End If
                     If Not objStatus = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled Then
                         ' blnShowPrompt is True, so the user may be asked for credentials while
                         ' connecting to the domain controller's root\cimv2 namespace.
-                        Me.bStHM = mFunctions.ConnectToComputer(xW9ZbZ, AssignedDomainName, AssignedDomainController, "root\cimv2", OnDZoZ, LfNrPZ, objConnection, blnShowPrompt, MainWindowHandle, ConMGRConnectionStatus, blnIsconnect, strMessage, blnIsLocalBinding)
+                        Me.mblnDomainConnected = mFunctions.ConnectToComputer(mobjDomainConnectionManager, AssignedDomainName, AssignedDomainController, "root\cimv2", mstrDomainUserName, mstrDomainPassword, objConnection, blnShowPrompt, MainWindowHandle, ConMGRConnectionStatus, blnIsconnect, strMessage, blnIsLocalBinding)
                         If blnIsconnect Then
                             ' The credentials are read back after connecting, so that values
                             ' entered at a prompt are kept for later folders in the same domain.
-                            If xW9ZbZ.GetConnectionObject(AssignedDomainName, objConnectAs) Then
-                                OnDZoZ = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
-                                LfNrPZ = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
+                            If mobjDomainConnectionManager.GetConnectionObject(AssignedDomainName, objConnectAs) Then
+                                mstrDomainUserName = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                                mstrDomainPassword = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                                 objConnectAs = Nothing
                             End If
                         End If
                     End If
                 Else
-                    bStHM = True
+                    mblnDomainConnected = True
                 End If
 
             Else
-                yASZeZ = HasRights("")
+                mblnHasRights = HasRights("")
 
 
             End If
@@ -268,8 +268,8 @@ Partial Public Class BuiltinReports
                         End If
                     End If
                     AssignedDomainName = XstrDomainName
-                    OnDZoZ = String.Empty
-                    LfNrPZ = String.Empty
+                    mstrDomainUserName = String.Empty
+                    mstrDomainPassword = String.Empty
                     Call .GetDCName(XstrDomainName, objComputer, AssignedDomainController)
                 End With
                 AssignedDomainController = AssignedDomainController.Replace("\\", "").Trim
@@ -281,36 +281,36 @@ Partial Public Class BuiltinReports
             blnShowPrompt = True
             If IsInteractive = "Y" Then
                 If Not String.IsNullOrEmpty(AssignedDomainName) Then
-                    ADConnectionManager.GetUserNamePasswordForDomain(AssignedDomainName, OnDZoZ, LfNrPZ)
+                    ADConnectionManager.GetUserNamePasswordForDomain(AssignedDomainName, mstrDomainUserName, mstrDomainPassword)
                     blnIsLocalBinding = ADConnectionManager.IsLocalBinding
                 End If
                 ' The credential steps follow the same rules as in ListSubDACPermissons. The
                 ' connection is attempted only when rights are missing and no stored user name or
                 ' password exists.
-                If HasRights("") = False And String.IsNullOrEmpty(OnDZoZ) = True And String.IsNullOrEmpty(LfNrPZ) = True Then
-                    objStatus = xW9ZbZ.GetConnectionStatus(AssignedDomainName)
+                If HasRights("") = False And String.IsNullOrEmpty(mstrDomainUserName) = True And String.IsNullOrEmpty(mstrDomainPassword) = True Then
+                    objStatus = mobjDomainConnectionManager.GetConnectionStatus(AssignedDomainName)
                     objConnectInfo = Nothing
-                    If xW9ZbZ.GetConnectionObject(AssignedDomainName, objConnectInfo) Then
-                        OnDZoZ = objConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
-                        LfNrPZ = objConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
+                    If mobjDomainConnectionManager.GetConnectionObject(AssignedDomainName, objConnectInfo) Then
+                        mstrDomainUserName = objConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                        mstrDomainPassword = objConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                         objConnectInfo = Nothing
 
                     End If
                     If Not objStatus = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled Then
-                        Me.bStHM = mFunctions.ConnectToComputer(xW9ZbZ, AssignedDomainName, AssignedDomainController, "root\cimv2", OnDZoZ, LfNrPZ, objConnection, blnShowPrompt, MainWindowHandle, ConMGRConnectionStatus, blnIsconnect, strMessage, blnIsLocalBinding)
+                        Me.mblnDomainConnected = mFunctions.ConnectToComputer(mobjDomainConnectionManager, AssignedDomainName, AssignedDomainController, "root\cimv2", mstrDomainUserName, mstrDomainPassword, objConnection, blnShowPrompt, MainWindowHandle, ConMGRConnectionStatus, blnIsconnect, strMessage, blnIsLocalBinding)
                         If blnIsconnect Then
-                            If xW9ZbZ.GetConnectionObject(AssignedDomainName, objConnectAs) Then
-                                OnDZoZ = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
-                                LfNrPZ = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
+                            If mobjDomainConnectionManager.GetConnectionObject(AssignedDomainName, objConnectAs) Then
+                                mstrDomainUserName = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                                mstrDomainPassword = objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                                 objConnectAs = Nothing
                             End If
                         End If
                     End If
                 Else
-                    bStHM = True
+                    mblnDomainConnected = True
                 End If
             Else
-                yASZeZ = HasRights("")
+                mblnHasRights = HasRights("")
             End If
             Call ShowDetailedProgressTrack(ep, ep, "", False, False)
             GetACLofDACFolder(objComputer, ep, blnIdenticalStatus, AssignedDomainName)

@@ -109,8 +109,8 @@ Partial Public Class BuiltinReports
 
             ' Cleared so values from the previous share's domain are not carried into this
             ' connection.
-            OnDZoZ = String.Empty
-            LfNrPZ = String.Empty
+            mstrDomainUserName = String.Empty
+            mstrDomainPassword = String.Empty
             If (Not String.IsNullOrEmpty(strShareDomainname) AndAlso IsUserLoginDomainIsSame = False) Then
                 obj = CreateObject("NTFSSecAuditorRPT.ARKStandardReports")
                 obj.WndHandle = 0
@@ -119,8 +119,8 @@ Partial Public Class BuiltinReports
                 Dim strDomainNameInfo() As String = strShareDomainname.Split("\"c)
 
                 AssignedDomainName = strShareDomainname
-                OnDZoZ = String.Empty
-                LfNrPZ = String.Empty
+                mstrDomainUserName = String.Empty
+                mstrDomainPassword = String.Empty
 
                 obj.GetDcName(strShareDomainname, Nothing, AssignedDomainController)
                 obj = Nothing
@@ -139,38 +139,38 @@ Partial Public Class BuiltinReports
             If IsInteractive = "Y" Then
 
                 If (String.IsNullOrEmpty(AssignedDomainName) = False) Then
-                    ADConnectionManager.GetUserNamePasswordForDomain(AssignedDomainName, OnDZoZ, LfNrPZ)
+                    ADConnectionManager.GetUserNamePasswordForDomain(AssignedDomainName, mstrDomainUserName, mstrDomainPassword)
                     BlnstoreUserCredentials = ADConnectionManager.IsLocalBinding
                 End If
 
                 ' Uses And rather than AndAlso, so HasRights("") is always evaluated. The
-                ' connection attempt is made only when rights are lacking and both OnDZoZ and
-                ' LfNrPZ are still empty.
-                If Not HasRights("") And String.IsNullOrEmpty(OnDZoZ) And String.IsNullOrEmpty(LfNrPZ) Then
-                    Dim objConnectionStatus As Object = xW9ZbZ.GetConnectionStatus(AssignedDomainName)
+                ' connection attempt is made only when rights are lacking and both mstrDomainUserName and
+                ' mstrDomainPassword are still empty.
+                If Not HasRights("") And String.IsNullOrEmpty(mstrDomainUserName) And String.IsNullOrEmpty(mstrDomainPassword) Then
+                    Dim objConnectionStatus As Object = mobjDomainConnectionManager.GetConnectionStatus(AssignedDomainName)
                     Dim connObj As Object = Nothing
-                    If xW9ZbZ.GetConnectionObject(AssignedDomainName, connObj) Then
-                        OnDZoZ = connObj.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
-                        LfNrPZ = connObj.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
+                    If mobjDomainConnectionManager.GetConnectionObject(AssignedDomainName, connObj) Then
+                        mstrDomainUserName = connObj.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                        mstrDomainPassword = connObj.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                         connObj = Nothing
                     End If
                     ' A domain whose login was already cancelled is not offered another connection
                     ' attempt.
                     If Not objConnectionStatus = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled Then
-                        bStHM = ConnectToComputer(xW9ZbZ, AssignedDomainName, AssignedDomainController, "root\cimv2", OnDZoZ, LfNrPZ, objConnConnInfo, BlnConnectionResult, MainWindowHandle, enumConnectionStatus, blnLoginCanceled, connectAsInfoObject, BlnstoreUserCredentials)
-                        ' After a cancelled prompt, OnDZoZ and LfNrPZ are reloaded from any
+                        mblnDomainConnected = ConnectToComputer(mobjDomainConnectionManager, AssignedDomainName, AssignedDomainController, "root\cimv2", mstrDomainUserName, mstrDomainPassword, objConnConnInfo, BlnConnectionResult, MainWindowHandle, enumConnectionStatus, blnLoginCanceled, connectAsInfoObject, BlnstoreUserCredentials)
+                        ' After a cancelled prompt, mstrDomainUserName and mstrDomainPassword are reloaded from any
                         ' connection object already held for the domain.
                         If blnLoginCanceled Then
-                            If (xW9ZbZ.GetConnectionObject(AssignedDomainName, connAsInfo)) Then
-                                OnDZoZ = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
-                                LfNrPZ = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
+                            If (mobjDomainConnectionManager.GetConnectionObject(AssignedDomainName, connAsInfo)) Then
+                                mstrDomainUserName = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                                mstrDomainPassword = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                                 connAsInfo = Nothing
                             End If
                         End If
                     End If
-                Else : bStHM = True
+                Else : mblnDomainConnected = True
                 End If
-            Else : yASZeZ = HasRights("")
+            Else : mblnHasRights = HasRights("")
             End If
 
 

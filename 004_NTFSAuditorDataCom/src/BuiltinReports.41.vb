@@ -44,8 +44,8 @@ Partial Public Class BuiltinReports
             AssignedDomainName = str_DestinationDomainName
             ' Credentials are cleared on every call so a previous domain's are never reused. The
             ' interactive branch refills them for the new domain.
-            OnDZoZ = String.Empty
-            LfNrPZ = String.Empty
+            mstrDomainUserName = String.Empty
+            mstrDomainPassword = String.Empty
             If Not String.IsNullOrEmpty(str_DestinationDomainName) AndAlso bIsSameDomain = False Then
                 ARKObj = CreateObject("NTFSSecAuditorRPT.ARKStandardReports")
                 With ARKObj
@@ -55,8 +55,8 @@ Partial Public Class BuiltinReports
                 End With
                 sp_Domain_Info = str_DestinationDomainName.Split("\"c)
                 AssignedDomainName = str_DestinationDomainName
-                OnDZoZ = String.Empty
-                LfNrPZ = String.Empty
+                mstrDomainUserName = String.Empty
+                mstrDomainPassword = String.Empty
                 ARKObj.GetDcName(str_DestinationDomainName, Nothing, AssignedDomainController)
                 ARKObj = Nothing
                 ' This removes every "\\" pair, so "\\DC01" becomes "DC01". An empty result is
@@ -70,42 +70,42 @@ Partial Public Class BuiltinReports
             bProcessEnable = True
             If Me.IsInteractive = "Y" Then
                 If Not String.IsNullOrEmpty(AssignedDomainName) Then
-                    NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetUserNamePasswordForDomain(AssignedDomainName, OnDZoZ, LfNrPZ)
+                    NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetUserNamePasswordForDomain(AssignedDomainName, mstrDomainUserName, mstrDomainPassword)
                     b_Is_LocalHost_Dest = NTFSSecurityManagementSuiteCommon.ADConnectionManager.IsLocalBinding
                 End If
                 ' The connection manager is consulted only when the caller lacks rights and no
                 ' stored user name or password was found. And evaluates all three operands, so
                 ' HasRights is always called.
-                If Not Me.HasRights("") And String.IsNullOrEmpty(OnDZoZ) And String.IsNullOrEmpty(LfNrPZ) Then
-                    ConnStatus = xW9ZbZ.GetConnectionStatus(AssignedDomainName)
+                If Not Me.HasRights("") And String.IsNullOrEmpty(mstrDomainUserName) And String.IsNullOrEmpty(mstrDomainPassword) Then
+                    ConnStatus = mobjDomainConnectionManager.GetConnectionStatus(AssignedDomainName)
                     btn_Ok_Value_Dest = Nothing
-                    If xW9ZbZ.GetConnectionObject(AssignedDomainName, btn_Ok_Value_Dest) Then
-                        OnDZoZ = btn_Ok_Value_Dest.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
-                        LfNrPZ = btn_Ok_Value_Dest.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
+                    If mobjDomainConnectionManager.GetConnectionObject(AssignedDomainName, btn_Ok_Value_Dest) Then
+                        mstrDomainUserName = btn_Ok_Value_Dest.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                        mstrDomainPassword = btn_Ok_Value_Dest.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                         btn_Ok_Value_Dest = Nothing
                     End If
-                    ' A cancelled login skips the connect, leaving bStHM as the previous call set
+                    ' A cancelled login skips the connect, leaving mblnDomainConnected as the previous call set
                     ' it.
                     If Not (ConnStatus = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled) Then
-                        bStHM = ConnectToComputer(xW9ZbZ, AssignedDomainName, AssignedDomainController, "root\cimv2", OnDZoZ, LfNrPZ, Type, bProcessEnable, Me.MainWindowHandle, res, exitAssign, wnd_h, b_Is_LocalHost_Dest)
+                        mblnDomainConnected = ConnectToComputer(mobjDomainConnectionManager, AssignedDomainName, AssignedDomainController, "root\cimv2", mstrDomainUserName, mstrDomainPassword, Type, bProcessEnable, Me.MainWindowHandle, res, exitAssign, wnd_h, b_Is_LocalHost_Dest)
                         ' exitAssign can only change through ConnectToComputer. When it is set,
                         ' credentials are re-read from the stored connection object and replace
                         ' those passed in.
                         If exitAssign = True Then
-                            If xW9ZbZ.GetConnectionObject(AssignedDomainName, btn_Ok_Value) Then
-                                OnDZoZ = btn_Ok_Value.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
-                                LfNrPZ = btn_Ok_Value.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
+                            If mobjDomainConnectionManager.GetConnectionObject(AssignedDomainName, btn_Ok_Value) Then
+                                mstrDomainUserName = btn_Ok_Value.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                                mstrDomainPassword = btn_Ok_Value.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                                 btn_Ok_Value = Nothing
                             End If
                         End If
                     End If
                 Else
                     ' Rights or stored credentials already suffice, so no connection is attempted.
-                    bStHM = True
+                    mblnDomainConnected = True
                 End If
             Else
                 ' Non-interactive runs never connect or prompt; only the rights check is recorded.
-                yASZeZ = HasRights("")
+                mblnHasRights = HasRights("")
             End If
             ' A header row with the path in both columns is written when the path equals either
             ' Uj1F8 or VaNfk. The read below happens either way.

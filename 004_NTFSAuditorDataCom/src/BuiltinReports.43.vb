@@ -125,9 +125,9 @@ Partial Public Class BuiltinReports
         Dim objMachineEntry As DirectoryEntry
         Dim objMemberSid As Object
         Try
-            ' Continues only if xW9ZbZ is set, IsInteractive is not "N", or yASZeZ is set.
+            ' Continues only if mobjDomainConnectionManager is set, IsInteractive is not "N", or mblnHasRights is set.
             ' Otherwise it returns without writing anything.
-            If xW9ZbZ IsNot Nothing OrElse Me.IsInteractive <> "N" OrElse yASZeZ Then
+            If mobjDomainConnectionManager IsNot Nothing OrElse Me.IsInteractive <> "N" OrElse mblnHasRights Then
             Else
                 Exit Function
             End If
@@ -165,26 +165,26 @@ Partial Public Class BuiltinReports
                     ' matches neither branch, so no row is written for it.
                     If Not (intGroupToken = 2) And Not (intGroupToken = 517 Or intGroupToken = 515 Or intGroupToken = 516 Or intGroupToken = 514 Or intGroupToken = 518 Or intGroupToken = 513) Then
 
-                        ' With yASZeZ set, binding uses no explicit credentials. Otherwise OnDZoZ
-                        ' and LfNrPZ are passed as the user name and password.
-                        If yASZeZ Then
+                        ' With mblnHasRights set, binding uses no explicit credentials. Otherwise mstrDomainUserName
+                        ' and mstrDomainPassword are passed as the user name and password.
+                        If mblnHasRights Then
                             objGroupEntry = New DirectoryEntry(strGroupPath)
                         Else
-                            objGroupEntry = New DirectoryEntry(strGroupPath, Me.OnDZoZ, Me.LfNrPZ)
+                            objGroupEntry = New DirectoryEntry(strGroupPath, Me.mstrDomainUserName, Me.mstrDomainPassword)
                         End If
 
                         For Each mem As String In objGroupEntry.Properties("member")
                             blnHasMembers = True
                             Dim sid As SecurityIdentifier = Nothing
                             Dim sub_grp_entry As DirectoryEntry
-                            If yASZeZ Then
+                            If mblnHasRights Then
                                 sub_grp_entry = New DirectoryEntry("LDAP://" & Me.AssignedDomainController & "/" & mem)
                             Else
-                                sub_grp_entry = New DirectoryEntry("LDAP://" & Me.AssignedDomainController & "/" & mem, Me.OnDZoZ, Me.LfNrPZ)
+                                sub_grp_entry = New DirectoryEntry("LDAP://" & Me.AssignedDomainController & "/" & mem, Me.mstrDomainUserName, Me.mstrDomainPassword)
                             End If
 
                             ' Members whose LDAP path cannot be bound are skipped without a row.
-                            If PathExists(sub_grp_entry, Me.OnDZoZ, Me.LfNrPZ) Then
+                            If PathExists(sub_grp_entry, Me.mstrDomainUserName, Me.mstrDomainPassword) Then
                                 ' act is replaced only when the member is a group. Later non-group
                                 ' members in this loop are detailed against the last group seen,
                                 ' or against the caller's act if none was seen yet.
@@ -229,10 +229,10 @@ Partial Public Class BuiltinReports
                             End If
                         Next
                     ElseIf (intGroupToken = 517 Or intGroupToken = 515 Or intGroupToken = 516 Or intGroupToken = 514 Or intGroupToken = 518 Or intGroupToken = 513) Then
-                        If yASZeZ Then
+                        If mblnHasRights Then
                             objMemberEntry = New DirectoryEntry(strGroupPath)
                         Else
-                            objMemberEntry = New DirectoryEntry(strGroupPath, Me.OnDZoZ, Me.LfNrPZ)
+                            objMemberEntry = New DirectoryEntry(strGroupPath, Me.mstrDomainUserName, Me.mstrDomainPassword)
                         End If
 
                         objMemberSid = New SecurityIdentifier(CType(objMemberEntry.Properties("ObjectSid").Value, Byte()), 0)
@@ -261,7 +261,7 @@ Partial Public Class BuiltinReports
         Dim strSubGroupMembers As String = String.Empty
         Dim blnHasMembers As Boolean = False
         Try
-            If xW9ZbZ IsNot Nothing OrElse Me.IsInteractive <> "N" OrElse yASZeZ Then
+            If mobjDomainConnectionManager IsNot Nothing OrElse Me.IsInteractive <> "N" OrElse mblnHasRights Then
             Else
                 Exit Function
             End If

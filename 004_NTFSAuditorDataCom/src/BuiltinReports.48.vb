@@ -89,9 +89,9 @@ Partial Public Class BuiltinReports
 
         Try
             ' The directory is queried only if one of three things holds: a connection manager is
-            ' set, the session is not marked "N", or yASZeZ is set. Otherwise only a code 5
+            ' set, the session is not marked "N", or mblnHasRights is set. Otherwise only a code 5
             ' message is logged and an empty list is returned.
-            If (xW9ZbZ IsNot Nothing) OrElse (IsInteractive <> "N") OrElse (yASZeZ = True) Then
+            If (mobjDomainConnectionManager IsNot Nothing) OrElse (IsInteractive <> "N") OrElse (mblnHasRights = True) Then
                 If fsTfN = False Then
                     strDomain = Mid(userpath, 1, InStr(userpath, "\") - 1)
                     'get domaincontroller
@@ -108,10 +108,10 @@ Partial Public Class BuiltinReports
                         If enttyp <> 2 Then
                             ' Without an explicit user name and password, DirectoryEntry binds
                             ' with the security context of the current process.
-                            If yASZeZ = True Then
+                            If mblnHasRights = True Then
                                 rootDirectoryEntry = New DirectoryEntry(userGroupPath)
                             Else
-                                rootDirectoryEntry = New DirectoryEntry(userGroupPath, OnDZoZ, LfNrPZ)
+                                rootDirectoryEntry = New DirectoryEntry(userGroupPath, mstrDomainUserName, mstrDomainPassword)
                             End If
                             usersamName = New String() {"samaccountname", "memberof"}
                             ' Only samaccountname and memberof are loaded. memberof holds
@@ -121,10 +121,10 @@ Partial Public Class BuiltinReports
                             For Each oResult As SearchResult In rootSearcher.FindAll
                                 For Each membergroupname In oResult.Properties("memberof")
                                     Dim ObjDirEntry As New DirectoryEntry
-                                    If yASZeZ = True Then
+                                    If mblnHasRights = True Then
                                         ObjDirEntry = New DirectoryEntry("LDAP://" & AssignedDomainController & "/" & membergroupname)
                                     Else
-                                        ObjDirEntry = New DirectoryEntry("LDAP://" & AssignedDomainController & "/" & membergroupname, OnDZoZ, LfNrPZ)
+                                        ObjDirEntry = New DirectoryEntry("LDAP://" & AssignedDomainController & "/" & membergroupname, mstrDomainUserName, mstrDomainPassword)
                                     End If
                                     ' Reading Name forces the bind. If the bind fails, the raw
                                     ' distinguished name is kept so the group still appears in the
@@ -188,7 +188,7 @@ Partial Public Class BuiltinReports
         Dim NetBiosName As Object = Nothing, blnGetDMinfo As Boolean = False
         Dim objctx As Object = Nothing
         Try
-            If (xW9ZbZ IsNot Nothing) OrElse (IsInteractive <> "N") OrElse (yASZeZ = True) Then
+            If (mobjDomainConnectionManager IsNot Nothing) OrElse (IsInteractive <> "N") OrElse (mblnHasRights = True) Then
                 If fsTfN = False Then
                     ' Same DOMAIN\name rule as for users. A path without a backslash ends in the
                     ' Catch with an empty list.
@@ -205,10 +205,10 @@ Partial Public Class BuiltinReports
                         Call GetGroupTokenFrompath(strParGrpPath, intGrpTyp)
                         If enttyp <> 2 Then
 
-                            If yASZeZ = True Then
+                            If mblnHasRights = True Then
                                 rootDirectoryEntry = New DirectoryEntry(strParGrpPath)
                             Else
-                                rootDirectoryEntry = New DirectoryEntry(strParGrpPath, OnDZoZ, LfNrPZ)
+                                rootDirectoryEntry = New DirectoryEntry(strParGrpPath, mstrDomainUserName, mstrDomainPassword)
                             End If
                             usersamName = New String() {"samaccountname", "memberof"}
                             rootSearcher = New DirectorySearcher(rootDirectoryEntry, "(objectclass=*)", usersamName)
@@ -216,10 +216,10 @@ Partial Public Class BuiltinReports
                             For Each oResult As SearchResult In rootSearcher.FindAll
                                 For Each membergroupname In oResult.Properties("memberof")
                                     Dim ObjDirEntry As New DirectoryEntry
-                                    If yASZeZ = True Then
+                                    If mblnHasRights = True Then
                                         rootDirectoryEntry = New DirectoryEntry("LDAP://" & AssignedDomainController & "/" & membergroupname)
                                     Else
-                                        rootDirectoryEntry = New DirectoryEntry("LDAP://" & AssignedDomainController & "/" & membergroupname, OnDZoZ, LfNrPZ)
+                                        rootDirectoryEntry = New DirectoryEntry("LDAP://" & AssignedDomainController & "/" & membergroupname, mstrDomainUserName, mstrDomainPassword)
                                     End If
                                     If strBufGrp.Contains(rootDirectoryEntry.Name) = False Then
                                         strBufGrp.Add(rootDirectoryEntry.Name)
@@ -254,10 +254,10 @@ Partial Public Class BuiltinReports
         Try
             If (lstVisited.Contains(strGroupPath) = False) Then lstVisited.Add(strGroupPath) Else WriteToLog(0, "Looping detected in path:" & Space(1) & strTraversedPath & Space(1) & "while traversing group membership for" & Space(1) & strMemberName, "Built-in Reports", "FilterOnlyGroupsFromGivenGroup") : Return blnLoop
             If (fsTfN = False) Then
-                If yASZeZ = True Then
+                If mblnHasRights = True Then
                     rootDirectoryEntry = New DirectoryEntry(strGroupPath)
                 Else
-                    rootDirectoryEntry = New DirectoryEntry(strGroupPath, OnDZoZ, LfNrPZ)
+                    rootDirectoryEntry = New DirectoryEntry(strGroupPath, mstrDomainUserName, mstrDomainPassword)
                 End If
                 ' The attribute-scoped query on "member" returns the objects listed in this
                 ' group's member attribute, filtered to groups.

@@ -410,10 +410,10 @@ Partial Public Class BuiltinReports
                                 ' member; otherwise the row keeps plain "User".
                                 GetSidFromAccountName(DomainandName, Groupmemers)
                                 If Not String.IsNullOrEmpty(Groupmemers) Then
-                                    If yASZeZ = True Then
+                                    If mblnHasRights = True Then
                                         objIdentityReference = New AccountObjectStatus(Groupmemers, "", "", False, Nothing, Nothing)
                                     Else
-                                        objIdentityReference = New AccountObjectStatus(Groupmemers, OnDZoZ, LfNrPZ, False, Nothing, Nothing)
+                                        objIdentityReference = New AccountObjectStatus(Groupmemers, mstrDomainUserName, mstrDomainPassword, False, Nothing, Nothing)
                                     End If
                                     actDtlsString = objIdentityReference.GetAccountStatus()
                                     If Not String.IsNullOrEmpty(actDtlsString) Then

@@ -39,9 +39,9 @@ Partial Public Class BuiltinReports
                     Exit Sub
                 End If
             End If
-            ' Work proceeds when xW9ZbZ is set, when IsInteractive is anything but "N", or when it
-            ' is "N" and yASZeZ is True. Otherwise only the credentials error is logged.
-            If xW9ZbZ IsNot Nothing OrElse If(IsInteractive = "N", yASZeZ, True) Then
+            ' Work proceeds when mobjDomainConnectionManager is set, when IsInteractive is anything but "N", or when it
+            ' is "N" and mblnHasRights is True. Otherwise only the credentials error is logged.
+            If mobjDomainConnectionManager IsNot Nothing OrElse If(IsInteractive = "N", mblnHasRights, True) Then
                 If Not fsTfN Then
                     ' With fromGroup True the caller passes a directory path directly, so the
                     ' lookup through GetADObjectPathCredUnChecked is skipped.
@@ -80,19 +80,19 @@ Partial Public Class BuiltinReports
                         ' here.
                         If Not (lGroupToken = 2) And Not (lGroupToken = 517 Or lGroupToken = 515 Or lGroupToken = 516 Or lGroupToken = 514 Or lGroupToken = 513 Or lGroupToken = 518) Then
                             ShowDetailedProgressTrack(ep, strTempPath, String.Empty, True, False)
-                            ' When yASZeZ is True, binding uses the current process identity.
-                            ' Otherwise it uses OnDZoZ and LfNrPZ. Every bind and status lookup in
+                            ' When mblnHasRights is True, binding uses the current process identity.
+                            ' Otherwise it uses mstrDomainUserName and mstrDomainPassword. Every bind and status lookup in
                             ' this method follows the same rule.
-                            If (yASZeZ) Then
+                            If (mblnHasRights) Then
                                 objGroup = New DirectoryEntry(strTempPath)
                             Else
-                                objGroup = New DirectoryEntry(strTempPath, OnDZoZ, LfNrPZ)
+                                objGroup = New DirectoryEntry(strTempPath, mstrDomainUserName, mstrDomainPassword)
                             End If
                             For Each objMember As Object In objGroup.Properties("member")
-                                If (yASZeZ) Then
+                                If (mblnHasRights) Then
                                     objOwnerEntry = New DirectoryEntry(Convert.ToString("LDAP://" + AssignedDomainController + "/") & objMember.ToString())
                                 Else
-                                    objOwnerEntry = New DirectoryEntry(Convert.ToString("LDAP://" + AssignedDomainController + "/") & objMember.ToString(), OnDZoZ, LfNrPZ)
+                                    objOwnerEntry = New DirectoryEntry(Convert.ToString("LDAP://" + AssignedDomainController + "/") & objMember.ToString(), mstrDomainUserName, mstrDomainPassword)
 
                                 End If
                                 ' Every member whose schema class is not "group" is stored with
@@ -105,10 +105,10 @@ Partial Public Class BuiltinReports
                                     ' returns "X". It falls back to "User (Active)" when the
                                     ' status is empty or the member string is empty.
                                     If Not String.IsNullOrEmpty(objMember.ToString()) Then
-                                        If (yASZeZ) Then
+                                        If (mblnHasRights) Then
                                             objAccountStatus = New AccountObjectStatus(Convert.ToString("LDAP://" + AssignedDomainController + "/") & objMember.ToString(), "", "", False, Nothing, Nothing)
                                         Else
-                                            objAccountStatus = New AccountObjectStatus(Convert.ToString("LDAP://" + AssignedDomainController + "/") & objMember.ToString(), OnDZoZ, LfNrPZ, False, Nothing, Nothing)
+                                            objAccountStatus = New AccountObjectStatus(Convert.ToString("LDAP://" + AssignedDomainController + "/") & objMember.ToString(), mstrDomainUserName, mstrDomainPassword, False, Nothing, Nothing)
                                         End If
                                         strAccountStatus = objAccountStatus.GetAccountStatus(False, 0)
                                         If Not String.IsNullOrEmpty(strAccountStatus) Then
@@ -134,10 +134,10 @@ Partial Public Class BuiltinReports
                             If GetObjectSIDCol(objGroup, objGroupSid) Then
                                 Dim lGroupRid As Integer
                                 If GetAccountRid(objGroupSid.ToString, lGroupRid) Then
-                                    If (yASZeZ) Then
+                                    If (mblnHasRights) Then
                                         objOwnerEntry = New DirectoryEntry(Convert.ToString("LDAP://" + AssignedDomainController))
                                     Else
-                                        objOwnerEntry = New DirectoryEntry(Convert.ToString("LDAP://" + AssignedDomainController), OnDZoZ, LfNrPZ)
+                                        objOwnerEntry = New DirectoryEntry(Convert.ToString("LDAP://" + AssignedDomainController), mstrDomainUserName, mstrDomainPassword)
                                     End If
                                     If objOwnerEntry IsNot Nothing Then
                                         Dim objPSearch As DirectorySearcher
@@ -168,10 +168,10 @@ Partial Public Class BuiltinReports
                                                         GetSamAccountNameFromName(dvntityName, StrName)
                                                         If Not String.IsNullOrEmpty(StrName) Then
                                                             Dim strAccountStatus As String
-                                                            If (yASZeZ) Then
+                                                            If (mblnHasRights) Then
                                                                 objAccountStatus = New AccountObjectStatus(StrName, "", "", False, Nothing, Nothing)
                                                             Else
-                                                                objAccountStatus = New AccountObjectStatus(StrName, OnDZoZ, LfNrPZ, False, Nothing, Nothing)
+                                                                objAccountStatus = New AccountObjectStatus(StrName, mstrDomainUserName, mstrDomainPassword, False, Nothing, Nothing)
                                                             End If
                                                             strAccountStatus = objAccountStatus.GetAccountStatus(False, 0)
                                                             If Not String.IsNullOrEmpty(strAccountStatus) Then
@@ -206,10 +206,10 @@ Partial Public Class BuiltinReports
                             ' so a group's own rows are written before any descent.
                             For Each objMember As Object In objGroup.Properties("member")
 
-                                If (yASZeZ) Then
+                                If (mblnHasRights) Then
                                     objOwnerEntry = New DirectoryEntry(Convert.ToString("LDAP://" + AssignedDomainController + "/") & objMember.ToString())
                                 Else
-                                    objOwnerEntry = New DirectoryEntry(Convert.ToString("LDAP://" + AssignedDomainController + "/") & objMember.ToString(), OnDZoZ, LfNrPZ)
+                                    objOwnerEntry = New DirectoryEntry(Convert.ToString("LDAP://" + AssignedDomainController + "/") & objMember.ToString(), mstrDomainUserName, mstrDomainPassword)
 
                                 End If
                                 If objOwnerEntry IsNot Nothing AndAlso objOwnerEntry.SchemaClassName = "group" Then
@@ -306,9 +306,9 @@ Partial Public Class BuiltinReports
             strFilter = "(&(primarygroupid=" & lngPrimaryGroupToken & ")(objectclass=*))"
             strLdapPath = "LDAP://" & AssignedDomainController
             ' The root bind here is chosen by HasRights, but the status lookup below is chosen by
-            ' yASZeZ, so the two may use different credentials.
+            ' mblnHasRights, so the two may use different credentials.
             If Not HasRights("") Then
-                objRootEntry = New DirectoryEntry(strLdapPath, OnDZoZ, LfNrPZ)
+                objRootEntry = New DirectoryEntry(strLdapPath, mstrDomainUserName, mstrDomainPassword)
             Else
                 objRootEntry = New DirectoryEntry(strLdapPath)
             End If
@@ -332,10 +332,10 @@ Partial Public Class BuiltinReports
                         If strAccountType = "User" Then
                             GetSamAccountNameFromName(strEntityName, strSamAccountName)
                             If Not String.IsNullOrEmpty(strSamAccountName) Then
-                                If (yASZeZ) Then
+                                If (mblnHasRights) Then
                                     objAccountStatus = New AccountObjectStatus(strSamAccountName, "", "", False, Nothing, Nothing)
                                 Else
-                                    objAccountStatus = New AccountObjectStatus(strSamAccountName, OnDZoZ, LfNrPZ, False, Nothing, Nothing)
+                                    objAccountStatus = New AccountObjectStatus(strSamAccountName, mstrDomainUserName, mstrDomainPassword, False, Nothing, Nothing)
                                 End If
                                 strAccountStatus = objAccountStatus.GetAccountStatus(False, 0)
                                 If Not String.IsNullOrEmpty(strAccountStatus) Then

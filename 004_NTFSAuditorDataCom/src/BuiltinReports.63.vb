@@ -136,12 +136,12 @@ Partial Public Class BuiltinReports
 
                         If Not String.IsNullOrEmpty(strTrusteeName) Then
 
-                            If yASZeZ Then
+                            If mblnHasRights Then
                                 objAccStatusAccount = New AccountObjectStatus(strTrusteeName, "",
                                     "", False, Nothing, Nothing)
                             Else
                                 objAccStatusAccount = New AccountObjectStatus(strTrusteeName,
-                                    OnDZoZ, LfNrPZ, False, Nothing, Nothing)
+                                    mstrDomainUserName, mstrDomainPassword, False, Nothing, Nothing)
                             End If
 
                             strGroupName = objAccStatusAccount.GetAccountStatus(False, 0)

@@ -261,8 +261,8 @@ Partial Public Class BuiltinReports
                 blnSameDomain = True
             End If
             AssignedDomainName = strDomainName
-            OnDZoZ = System.String.Empty
-            LfNrPZ = System.String.Empty
+            mstrDomainUserName = System.String.Empty
+            mstrDomainPassword = System.String.Empty
             ' With an empty domain name no lookup is done, and AssignedDomainController keeps
             ' whatever value it had before.
             If Not String.IsNullOrEmpty(strDomainName) AndAlso Not blnSameDomain Then

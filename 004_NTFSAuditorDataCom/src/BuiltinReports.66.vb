@@ -237,10 +237,10 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(AssignedDomainController) Then
                             GetSidFromAccountName(strTrustee, strSid)
                             If Not String.IsNullOrEmpty(strSid) Then
-                                If Me.yASZeZ Then
+                                If Me.mblnHasRights Then
                                     objAccountObjectStatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(strSid, "", "", False, Nothing, Nothing)
                                 Else
-                                    objAccountObjectStatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(strSid, OnDZoZ, LfNrPZ, False, Nothing, Nothing)
+                                    objAccountObjectStatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(strSid, mstrDomainUserName, mstrDomainPassword, False, Nothing, Nothing)
                                 End If
                                 strVulnerabilitiesDomain = objAccountObjectStatus.GetAccountStatus(False, 0)
                                 ' An empty status is reported as active. For example, type "User"
@@ -534,8 +534,8 @@ Skip_dir:
 
             ' Cleared for each share, so account status lookups for this share get empty values
             ' here.
-            OnDZoZ = String.Empty
-            LfNrPZ = String.Empty
+            mstrDomainUserName = String.Empty
+            mstrDomainPassword = String.Empty
 
             If Not String.IsNullOrEmpty(strDomainName) Then
                 If blnIsSameDomain = False Then

@@ -126,12 +126,12 @@ Partial Public Class BuiltinReports
                     If Not String.IsNullOrEmpty(AssignedDomainController) Then
                         GetUserADsPath(strAccountName, strDisableADPath)
                         If Not String.IsNullOrEmpty(strDisableADPath) Then
-                            ' When yASZeZ is set, the status check gets empty strings instead of
-                            ' OnDZoZ and LfNrPZ.
-                            If yASZeZ Then
+                            ' When mblnHasRights is set, the status check gets empty strings instead of
+                            ' mstrDomainUserName and mstrDomainPassword.
+                            If mblnHasRights Then
                                 objAccountStatus = New AccountObjectStatus(strDisableADPath, String.Empty, String.Empty, False, Nothing, Nothing)
                             Else
-                                objAccountStatus = New AccountObjectStatus(strDisableADPath, OnDZoZ, LfNrPZ, False, Nothing, Nothing)
+                                objAccountStatus = New AccountObjectStatus(strDisableADPath, mstrDomainUserName, mstrDomainPassword, False, Nothing, Nothing)
                             End If
                             Dim aI As Integer = 0
                             strUserType = objAccountStatus.GetAccountStatus(False, aI)
@@ -290,8 +290,8 @@ Partial Public Class BuiltinReports
 
             ' Cleared for every share so that values from the previous share never reach the
             ' account status check in the disabled-account pass.
-            OnDZoZ = String.Empty
-            LfNrPZ = String.Empty
+            mstrDomainUserName = String.Empty
+            mstrDomainPassword = String.Empty
 
             If Not String.IsNullOrEmpty(strDomainName) AndAlso blnTargetDomainSearched = False Then
                 AssignedDomainController = GetDomainController(strDomainName, objDeAdvancedSearcher, objSearchResult, blnIsAutoRidRange, objServerEntries, blnIsAuditorDomainAccount,

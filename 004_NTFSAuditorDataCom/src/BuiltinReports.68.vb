@@ -148,13 +148,13 @@ Partial Public Class BuiltinReports
                             ResolveADAccountName(strUnResolvedSIDValue, strResolvedAD)
                             If Not String.IsNullOrEmpty(strResolvedAD) Then
 
-                                ' When yASZeZ is set, the status query gets empty values instead
-                                ' of OnDZoZ and LfNrPZ. Those two are reset to empty for each
+                                ' When mblnHasRights is set, the status query gets empty values instead
+                                ' of mstrDomainUserName and mstrDomainPassword. Those two are reset to empty for each
                                 ' share.
-                                If yASZeZ Then
+                                If mblnHasRights Then
                                     accountObjStatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(strResolvedAD, "", "", False, Nothing, Nothing)
                                 Else
-                                    accountObjStatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(strResolvedAD, OnDZoZ, LfNrPZ, False, Nothing, Nothing)
+                                    accountObjStatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(strResolvedAD, mstrDomainUserName, mstrDomainPassword, False, Nothing, Nothing)
                                 End If
 
                                 ' The status is appended to the SID type. An empty status is shown
@@ -464,8 +464,8 @@ Partial Public Class BuiltinReports
 
             AssignedDomainName = argShareDomainName
             ' Credentials are cleared for each share so none carry over from the previous one.
-            OnDZoZ = String.Empty
-            LfNrPZ = String.Empty
+            mstrDomainUserName = String.Empty
+            mstrDomainPassword = String.Empty
             If Not String.IsNullOrEmpty(argShareDomainName) Then
                 If Not isDomainMatched Then
                     AssignedDomainController = GetDomainController(argShareDomainName, automatedReportJobsObj, alertTypeRow, objectStatus, automatedAlertsObj, isSharePath, automateLogs, isMemberInformation)

@@ -644,8 +644,8 @@ Partial Public Class BuiltinReports
             End If
             AssignedDomainName = strDomainName
 
-            OnDZoZ = String.Empty
-            LfNrPZ = String.Empty
+            mstrDomainUserName = String.Empty
+            mstrDomainPassword = String.Empty
             If Not String.IsNullOrEmpty(strDomainName) Then
 
                 If blnSameDomain = False Then

@@ -371,15 +371,15 @@ Partial Public Class BuiltinReports
 
                         If Not String.IsNullOrEmpty(ThreadedString) Then
 
-                            ' With yASZeZ set, the status object is built with empty strings
-                            ' instead of OnDZoZ and LfNrPZ.
-                            If yASZeZ Then
+                            ' With mblnHasRights set, the status object is built with empty strings
+                            ' instead of mstrDomainUserName and mstrDomainPassword.
+                            If mblnHasRights Then
 
                                 accountstatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(ThreadedString, String.Empty, String.Empty, False)
 
                             Else
 
-                                accountstatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(ThreadedString, OnDZoZ, LfNrPZ, False)
+                                accountstatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(ThreadedString, mstrDomainUserName, mstrDomainPassword, False)
 
                             End If
 
@@ -687,13 +687,13 @@ Partial Public Class BuiltinReports
                                 If Not String.IsNullOrEmpty(UserStatus) Then
 
 
-                                    If yASZeZ Then
+                                    If mblnHasRights Then
 
                                         user = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(UserStatus, String.Empty, String.Empty, False)
 
                                     Else
 
-                                        user = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(UserStatus, OnDZoZ, LfNrPZ, False)
+                                        user = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(UserStatus, mstrDomainUserName, mstrDomainPassword, False)
 
                                     End If
 

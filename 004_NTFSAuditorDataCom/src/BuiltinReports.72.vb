@@ -62,10 +62,10 @@ Partial Public Class BuiltinReports
             End If
 
             GetInitialPath(ShareFolderPath, SharefolderPathType)
-            ' Work continues only when xW9ZbZ is set, IsInteractive is not "N", or yASZeZ is True.
+            ' Work continues only when mobjDomainConnectionManager is set, IsInteractive is not "N", or mblnHasRights is True.
             ' Otherwise the lack of access is logged and nothing is stored.
-            If Not xW9ZbZ Is Nothing OrElse IsInteractive <> "N" Then
-            ElseIf yASZeZ Then
+            If Not mobjDomainConnectionManager Is Nothing OrElse IsInteractive <> "N" Then
+            ElseIf mblnHasRights Then
             Else
                 WriteToLog(5, "Unable to access domain controller with current credentials", "Built-in Reports", "GetMembershipForGroupFromDCForNestedGroupsInVulnerabilities")
                 Exit Try
@@ -108,22 +108,22 @@ Partial Public Class BuiltinReports
             ' group is neither expanded nor searched.
             If lngPrimaryGroupToken <> 2 And (lngPrimaryGroupToken <> 517 And lngPrimaryGroupToken <> 515 And lngPrimaryGroupToken <> 516 And lngPrimaryGroupToken <> 514 And lngPrimaryGroupToken <> 513 And lngPrimaryGroupToken <> 518) Then
                 ShowDetailedProgressTrack(ep, Grouppath, String.Empty, True, False)
-                If yASZeZ Then
-                    ' With yASZeZ True the current credentials are used. Otherwise OnDZoZ and
-                    ' LfNrPZ are passed as user name and password, and every bind below follows
+                If mblnHasRights Then
+                    ' With mblnHasRights True the current credentials are used. Otherwise mstrDomainUserName and
+                    ' mstrDomainPassword are passed as user name and password, and every bind below follows
                     ' the same rule.
                     objADGroup = New DirectoryEntry(Grouppath)
                 Else
-                    objADGroup = New DirectoryEntry(Grouppath, OnDZoZ, LfNrPZ)
+                    objADGroup = New DirectoryEntry(Grouppath, mstrDomainUserName, mstrDomainPassword)
                 End If
                 ' Non-group members are stored in this first pass, before the second loop appends
                 ' subgroup names to TraversalOrder. Each record therefore carries the chain that
                 ' led to this group.
                 For Each member In objADGroup.Properties("member")
-                    If yASZeZ Then
+                    If mblnHasRights Then
                         objmember = New System.DirectoryServices.DirectoryEntry("LDAP://" & AssignedDomainController & "/" & member.ToString)
                     Else
-                        objmember = New System.DirectoryServices.DirectoryEntry("LDAP://" & AssignedDomainController & "/" & member.ToString, OnDZoZ, LfNrPZ)
+                        objmember = New System.DirectoryServices.DirectoryEntry("LDAP://" & AssignedDomainController & "/" & member.ToString, mstrDomainUserName, mstrDomainPassword)
                     End If
                     ' Every member whose schema class is not "group", computers included, is
                     ' recorded with account type "User".
@@ -134,10 +134,10 @@ Partial Public Class BuiltinReports
                         ' An empty status from GetAccountStatus also becomes "(Active)", while a
                         ' status "X" becomes "User (X)".
                         If Not String.IsNullOrEmpty(member.ToString()) Then
-                            If yASZeZ Then
+                            If mblnHasRights Then
                                 acctObjstatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus("LDAP://" & AssignedDomainController & "/" & member.ToString, "", "", False)
                             Else
-                                acctObjstatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus("LDAP://" & AssignedDomainController & "/" & member.ToString, OnDZoZ, LfNrPZ, False)
+                                acctObjstatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus("LDAP://" & AssignedDomainController & "/" & member.ToString, mstrDomainUserName, mstrDomainPassword, False)
                             End If
                             OjectStatus = acctObjstatus.GetAccountStatus(False, 0)
                             If Not String.IsNullOrEmpty(OjectStatus) Then
@@ -157,10 +157,10 @@ Partial Public Class BuiltinReports
                 ' the group's RID.
                 If GetCustomPrimaryGroup(objADGroup, tmpDomainSid) Then
                     If GetRIDFromSID(tmpDomainSid.ToString, PrimaryGroupRID) Then
-                        If yASZeZ Then
+                        If mblnHasRights Then
                             objmember = New System.DirectoryServices.DirectoryEntry("LDAP://" & AssignedDomainController)
                         Else
-                            objmember = New System.DirectoryServices.DirectoryEntry("LDAP://" & AssignedDomainController, OnDZoZ, LfNrPZ)
+                            objmember = New System.DirectoryServices.DirectoryEntry("LDAP://" & AssignedDomainController, mstrDomainUserName, mstrDomainPassword)
                         End If
                         If Not objmember Is Nothing Then
                             ' For a RID of 1105 the filter becomes
@@ -180,10 +180,10 @@ Partial Public Class BuiltinReports
                                         If PrimaryAccountType = "User" Then
                                             GetUserADsPath(PrimaryGroupName, ForeignDomainName)
                                             If Not String.IsNullOrEmpty(ForeignDomainName) Then
-                                                If yASZeZ Then
+                                                If mblnHasRights Then
                                                     acctObjstatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(ForeignDomainName, "", "", False)
                                                 Else
-                                                    acctObjstatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(ForeignDomainName, OnDZoZ, LfNrPZ, False)
+                                                    acctObjstatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(ForeignDomainName, mstrDomainUserName, mstrDomainPassword, False)
                                                 End If
                                                 OjectStatus = acctObjstatus.GetAccountStatus(False, 0)
                                                 If Not String.IsNullOrEmpty(OjectStatus) Then
@@ -209,10 +209,10 @@ Partial Public Class BuiltinReports
                     End If
                 End If
                 For Each member In objADGroup.Properties("member")
-                    If yASZeZ Then
+                    If mblnHasRights Then
                         objmember = New System.DirectoryServices.DirectoryEntry("LDAP://" & AssignedDomainController & "/" & member.ToString)
                     Else
-                        objmember = New System.DirectoryServices.DirectoryEntry("LDAP://" & AssignedDomainController & "/" & member.ToString, OnDZoZ, LfNrPZ)
+                        objmember = New System.DirectoryServices.DirectoryEntry("LDAP://" & AssignedDomainController & "/" & member.ToString, mstrDomainUserName, mstrDomainPassword)
                     End If
                     If Not objmember Is Nothing AndAlso objmember.SchemaClassName = "group" Then
                         ' Subgroups are recorded under objmember.Path. The recursive call passes
@@ -280,9 +280,9 @@ Partial Public Class BuiltinReports
             ' For token 513 the filter is "(&(primarygroupid=513)(objectclass=*))".
             strSearchFilter = "(&(primarygroupid=" & lngPrimaryGroupToken & ")(objectclass=*))"
             strDomainADsPath = "LDAP://" & AssignedDomainController
-            ' The bind here follows HasRights(""), while the status lookups below follow yASZeZ.
+            ' The bind here follows HasRights(""), while the status lookups below follow mblnHasRights.
             If HasRights("") = False Then
-                objDomain = New DirectoryEntry(strDomainADsPath, OnDZoZ, LfNrPZ)
+                objDomain = New DirectoryEntry(strDomainADsPath, mstrDomainUserName, mstrDomainPassword)
             Else
                 objDomain = New DirectoryEntry(strDomainADsPath)
             End If
@@ -306,10 +306,10 @@ Partial Public Class BuiltinReports
                         If account_Type = "User" Then
                             GetUserADsPath(AccountName, DomainName)
                             If Not String.IsNullOrEmpty(DomainName) Then
-                                If yASZeZ Then
+                                If mblnHasRights Then
                                     acctObjstatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(DomainName, "", "", False)
                                 Else
-                                    acctObjstatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(DomainName, OnDZoZ, LfNrPZ, False)
+                                    acctObjstatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(DomainName, mstrDomainUserName, mstrDomainPassword, False)
                                 End If
                                 OjectStatus = acctObjstatus.GetAccountStatus(False, 0)
                                 If Not String.IsNullOrEmpty(OjectStatus) Then

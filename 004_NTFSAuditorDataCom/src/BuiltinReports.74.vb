@@ -149,8 +149,8 @@ Partial Public Class BuiltinReports
 
                     ' Stored credentials are cleared so that values from an earlier call are not
                     ' reused for this domain.
-                    OnDZoZ = String.Empty
-                    LfNrPZ = String.Empty
+                    mstrDomainUserName = String.Empty
+                    mstrDomainPassword = String.Empty
 
                     serverName = GetServerNameFromUNCPath(folderPath)
 
@@ -172,42 +172,42 @@ Partial Public Class BuiltinReports
                 connectFlag = True
                 If IsInteractive = "Y" Then
                     If Not String.IsNullOrEmpty(AssignedDomainName) Then
-                        NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetUserNamePasswordForDomain(AssignedDomainName, OnDZoZ, LfNrPZ)
+                        NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetUserNamePasswordForDomain(AssignedDomainName, mstrDomainUserName, mstrDomainPassword)
                         isLocalBinding = NTFSSecurityManagementSuiteCommon.ADConnectionManager.IsLocalBinding
                     End If
                     ' This uses "And", not "AndAlso", so HasRights is always evaluated. The
                     ' connection manager is used only when there are no rights and no stored
                     ' credentials.
-                    If HasRights("") = False And String.IsNullOrEmpty(OnDZoZ) = True And String.IsNullOrEmpty(LfNrPZ) = True Then
-                        loginStatus = xW9ZbZ.GetConnectionStatus(AssignedDomainName)
+                    If HasRights("") = False And String.IsNullOrEmpty(mstrDomainUserName) = True And String.IsNullOrEmpty(mstrDomainPassword) = True Then
+                        loginStatus = mobjDomainConnectionManager.GetConnectionStatus(AssignedDomainName)
                         connectInfo = Nothing
-                        If xW9ZbZ.GetConnectionObject(AssignedDomainName, connectInfo) Then
-                            OnDZoZ = connectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
-                            LfNrPZ = connectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
+                        If mobjDomainConnectionManager.GetConnectionObject(AssignedDomainName, connectInfo) Then
+                            mstrDomainUserName = connectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                            mstrDomainPassword = connectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                             connectInfo = Nothing
                         End If
                         ' If the login was cancelled, no connection is attempted.
                         If Not (loginStatus = mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled) Then
-                            bStHM = mFunctions.ConnectToComputer(xW9ZbZ, AssignedDomainName, AssignedDomainController, "root\cimv2", OnDZoZ, LfNrPZ, connectionObject, connectFlag, MainWindowHandle, connectionStatus, credentialsChanged, connectionContext, isLocalBinding)
+                            mblnDomainConnected = mFunctions.ConnectToComputer(mobjDomainConnectionManager, AssignedDomainName, AssignedDomainController, "root\cimv2", mstrDomainUserName, mstrDomainPassword, connectionObject, connectFlag, MainWindowHandle, connectionStatus, credentialsChanged, connectionContext, isLocalBinding)
                             ' The connection step may replace the credentials, so they are read
                             ' again from the connection manager.
                             If credentialsChanged = True Then
-                                If xW9ZbZ.GetConnectionObject(AssignedDomainName, retryConnectInfo) Then
-                                    OnDZoZ = retryConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
-                                    LfNrPZ = retryConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
+                                If mobjDomainConnectionManager.GetConnectionObject(AssignedDomainName, retryConnectInfo) Then
+                                    mstrDomainUserName = retryConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                                    mstrDomainPassword = retryConnectInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                                     retryConnectInfo = Nothing
                                 End If
                             End If
                         End If
 
                     Else
-                        bStHM = True
+                        mblnDomainConnected = True
                     End If
 
                 Else
-                    ' yASZeZ is assigned only in non-interactive mode. In interactive mode it
+                    ' mblnHasRights is assigned only in non-interactive mode. In interactive mode it
                     ' keeps whatever value it already had.
-                    yASZeZ = HasRights("")
+                    mblnHasRights = HasRights("")
                 End If
 
 
@@ -215,12 +215,12 @@ Partial Public Class BuiltinReports
 
                     GetUserADsPath(accountName, accountPath)
                     If Not String.IsNullOrEmpty(accountPath) Then
-                        ' When yASZeZ is set, the status lookup gets an empty user name and
+                        ' When mblnHasRights is set, the status lookup gets an empty user name and
                         ' password instead of the stored ones.
-                        If yASZeZ Then
+                        If mblnHasRights Then
                             accountStatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(accountPath, "", "", False, Nothing, Nothing)
                         Else
-                            accountStatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(accountPath, OnDZoZ, LfNrPZ, False, Nothing, Nothing)
+                            accountStatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(accountPath, mstrDomainUserName, mstrDomainPassword, False, Nothing, Nothing)
                         End If
 
                         accountStatusText = accountStatus.GetAccountStatus(False, 0)

@@ -351,8 +351,8 @@ Partial Public Class BuiltinReports
                 End If
             End If
             AssignedDomainName = strDomain
-            OnDZoZ = String.Empty
-            LfNrPZ = String.Empty
+            mstrDomainUserName = String.Empty
+            mstrDomainPassword = String.Empty
             ' An empty domain also skips the lookup, leaving AssignedDomainController as set by an
             ' earlier share.
             If Not String.IsNullOrEmpty(strDomain) AndAlso Not boolDomainCheck Then

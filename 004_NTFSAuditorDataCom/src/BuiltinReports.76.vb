@@ -154,13 +154,13 @@ Partial Public Class BuiltinReports
 
                         'here we getting account name,hence proceed.
                         If Not String.IsNullOrEmpty(resolvedAccountName) Then
-                            ' yASZeZ and the OnDZoZ/LfNrPZ credentials are both set by the
-                            ' last GetDCForDoaminEx call. When yASZeZ is True, the status
+                            ' mblnHasRights and the mstrDomainUserName/mstrDomainPassword credentials are both set by the
+                            ' last GetDCForDoaminEx call. When mblnHasRights is True, the status
                             ' lookup gets empty credentials.
-                            If yASZeZ Then
+                            If mblnHasRights Then
                                 accountStatus = New AccountObjectStatus(resolvedAccountName, "", "", False, Nothing, Nothing)
                             Else
-                                accountStatus = New AccountObjectStatus(resolvedAccountName, OnDZoZ, LfNrPZ, False, Nothing, Nothing)
+                                accountStatus = New AccountObjectStatus(resolvedAccountName, mstrDomainUserName, mstrDomainPassword, False, Nothing, Nothing)
                             End If
 
                             objectTypeText = accountStatus.GetAccountStatus(False, 0)
@@ -496,8 +496,8 @@ Partial Public Class BuiltinReports
                                         ByVal cachedConnection As Object, ByVal commandType As Object) As String
 
         ' Returns the chosen domain controller name, or "" when none is found or an exception
-        ' occurs. As side effects it sets AssignedDomainName, the OnDZoZ/LfNrPZ credentials
-        ' and yASZeZ.
+        ' occurs. As side effects it sets AssignedDomainName, the mstrDomainUserName/mstrDomainPassword credentials
+        ' and mblnHasRights.
         Dim isLocalBinding As Boolean
         Dim dcName As String = ""
         isLocalBinding = False
@@ -509,8 +509,8 @@ Partial Public Class BuiltinReports
             AssignedDomainName = domainName
             ' Credentials are cleared first so none from a previously looked-up domain carry
             ' over when nothing below supplies new ones.
-            OnDZoZ = String.Empty
-            LfNrPZ = String.Empty
+            mstrDomainUserName = String.Empty
+            mstrDomainPassword = String.Empty
             connStatus = mVariables.ConMGRConnectionStatusEnum.ConMGRConnectionStatusNotConnected
             ' Only an exact "Y" takes the connection-manager path. Any other value enumerates
             ' domain controllers directly.
@@ -519,18 +519,18 @@ Partial Public Class BuiltinReports
                 If Not String.IsNullOrEmpty(AssignedDomainName) Then
                     ' Stored credentials for the domain are read before connecting, so
                     ' ConnectToComputer receives them.
-                    ADConnectionManager.GetUserNamePasswordForDomain(domainName, OnDZoZ, LfNrPZ)
+                    ADConnectionManager.GetUserNamePasswordForDomain(domainName, mstrDomainUserName, mstrDomainPassword)
                     isLocalBinding = ADConnectionManager.IsLocalBinding
                 End If
-                connectionStatus = xW9ZbZ.GetConnectionStatus(AssignedDomainName)
+                connectionStatus = mobjDomainConnectionManager.GetConnectionStatus(AssignedDomainName)
 
                 connInfo = Nothing
                 ' An existing connection object overrides the host name and credentials found
                 ' so far.
-                If xW9ZbZ.GetConnectionObject(AssignedDomainName, connInfo) Then
+                If mobjDomainConnectionManager.GetConnectionObject(AssignedDomainName, connInfo) Then
                     dcName = connInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyHostName)
-                    OnDZoZ = connInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
-                    LfNrPZ = connInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
+                    mstrDomainUserName = connInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                    mstrDomainPassword = connInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                     connInfo = Nothing
                 End If
 
@@ -542,31 +542,31 @@ Partial Public Class BuiltinReports
                         'name and password there will be no requirement for using
                         'the thread.Calling without thread will avoid confusion
                         'on whether the connection has been successful.
-                        bStHM = mFunctions.ConnectToComputer(xW9ZbZ, AssignedDomainName, AssignedDomainController, "root\cimv2", OnDZoZ, LfNrPZ, _
+                        mblnDomainConnected = mFunctions.ConnectToComputer(mobjDomainConnectionManager, AssignedDomainName, AssignedDomainController, "root\cimv2", mstrDomainUserName, mstrDomainPassword, _
                                                                 cachedConnection, loginCanceled, MainWindowHandle, connStatus, loadLocalBinding, commandType, isLocalBinding)
                     End If
 
                     If loadLocalBinding Then
-                        If xW9ZbZ.GetConnectionObject(AssignedDomainName, connAsInfo) Then
+                        If mobjDomainConnectionManager.GetConnectionObject(AssignedDomainName, connAsInfo) Then
                             dcName = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyHostName)
-                            OnDZoZ = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
-                            LfNrPZ = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
+                            mstrDomainUserName = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                            mstrDomainPassword = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                             connAsInfo = Nothing
                         End If
                     Else
-                        If xW9ZbZ.GetConnectionObject(AssignedDomainName, connAsInfo) Then
+                        If mobjDomainConnectionManager.GetConnectionObject(AssignedDomainName, connAsInfo) Then
                             dcName = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyHostName)
-                            OnDZoZ = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
-                            LfNrPZ = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
+                            mstrDomainUserName = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                            mstrDomainPassword = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                             connAsInfo = Nothing
                         End If
                     End If
                 Else
                     connAsInfo = New ConnectAsInfo
-                    If xW9ZbZ.GetConnectionObject(AssignedDomainName, connAsInfo) Then
+                    If mobjDomainConnectionManager.GetConnectionObject(AssignedDomainName, connAsInfo) Then
                         dcName = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyHostName)
-                        OnDZoZ = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
-                        LfNrPZ = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
+                        mstrDomainUserName = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                        mstrDomainPassword = connAsInfo.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyPassword)
                     End If
                 End If
 
@@ -574,14 +574,14 @@ Partial Public Class BuiltinReports
                 ' connection object was found.
                 AssignedDomainController = dcName
                 ' HasRights is evaluated again after each lookup on both paths. If an
-                ' exception occurs first, yASZeZ keeps its earlier value.
-                yASZeZ = HasRights("")
+                ' exception occurs first, mblnHasRights keeps its earlier value.
+                mblnHasRights = HasRights("")
             Else
                 errorInfo = Nothing
                 dcList = New List(Of String)
 
                 'get list of dcs for domains
-                dcList = mFunctions.EnumerateDCsFromDomain(domainName, OnDZoZ, LfNrPZ, errorInfo)
+                dcList = mFunctions.EnumerateDCsFromDomain(domainName, mstrDomainUserName, mstrDomainPassword, errorInfo)
 
                 If Not IsNothing(errorInfo) Then
                     ' The error is only logged; processing continues with whatever list was
@@ -598,14 +598,14 @@ Partial Public Class BuiltinReports
                     For Each dc As String In dcList
                         ' The order of dcList decides which controller is used. Once one
                         ' accepts the connection, the rest are never tried.
-                        If mFunctions.OpenLDAPConnectionEx(dc, OnDZoZ, LfNrPZ, isLocalBinding) Then
+                        If mFunctions.OpenLDAPConnectionEx(dc, mstrDomainUserName, mstrDomainPassword, isLocalBinding) Then
                             dcName = dc
                             AssignedDomainController = dc
                             Exit For
                         End If
                     Next
                 End If
-                yASZeZ = HasRights("")
+                mblnHasRights = HasRights("")
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "GetDCForDomain")

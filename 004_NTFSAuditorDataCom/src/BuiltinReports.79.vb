@@ -38,7 +38,7 @@ Partial Public Class BuiltinReports
         Try
             blnHasRights = objDCDetails.IsHasRights
 
-            If xW9ZbZ IsNot Nothing OrElse IsInteractive <> "N" Then
+            If mobjDomainConnectionManager IsNot Nothing OrElse IsInteractive <> "N" Then
                 'Do nothing
             ElseIf blnHasRights = False Then
                 WriteToLog(5, "Unable to access domain controller with current credentials", "Built-in Reports", "GetUsersMemberShipFromDcgroups")

@@ -634,7 +634,7 @@ Partial Public Class BuiltinReports
     ''' </summary>
     Private Function N6Ncu(ByVal strGroupPath As String, ByVal strMemberName As String, ByRef strGroupName As String) As Boolean
         Try
-            Using objGroup As DirectoryServices.DirectoryEntry = IIf(yASZeZ, New DirectoryServices.DirectoryEntry(strGroupPath), New DirectoryServices.DirectoryEntry(strGroupPath, OnDZoZ, LfNrPZ))
+            Using objGroup As DirectoryServices.DirectoryEntry = IIf(mblnHasRights, New DirectoryServices.DirectoryEntry(strGroupPath), New DirectoryServices.DirectoryEntry(strGroupPath, mstrDomainUserName, mstrDomainPassword))
                 strGroupName = CStr(objGroup.Properties("sAMAccountName").Value)
                 For Each objMember As Object In objGroup.Properties("member")
                     Dim strMemberDN As String = CStr(objMember)

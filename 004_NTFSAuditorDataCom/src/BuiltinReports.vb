@@ -559,7 +559,7 @@ Partial Public Class BuiltinReports
             mobjConnectionMgr = CType(value, NTFSSecurityManagementSuiteCommon.ConnectionManager)
             ' The folder, compare, vulnerability and DAC walks ask it for the domain's connection,
             ' the DAC collector of BuiltinReports.4 under its own name.
-            xW9ZbZ = mobjConnectionMgr
+            mobjDomainConnectionManager = mobjConnectionMgr
             xcmADConnectionmanager = mobjConnectionMgr
         End Set
     End Property
