@@ -152,7 +152,7 @@ Public Class AuditorTests
         Dim dtExported As DataTable = CompareRows(7, {"\\SRV\data", "hr", "Everyone", "Allow", "No", "Modify", "This folder only"})
 
         Assert.Equal(New List(Of String) From {"\\SRV\data(B)|Admins|", "\\SRV\data(B)|Everyone|Modified [Permissions]", "\\SRV\data(C)|Everyone|Modified [Permissions]"},
-                     RunCompare("CompareExportAndSharedFolderDataTables", "MtFKiZ", "tblCompareExportFile-FolderSecurity", dtNow, dtExported, "[Folder Path], [User Name], [Change Type]"))
+                     RunCompare("CompareExportAndSharedFolderDataTables", "mstrPermissionTable", "tblCompareExportFile-FolderSecurity", dtNow, dtExported, "[Folder Path], [User Name], [Change Type]"))
     End Sub
 
     <Fact>

@@ -60,7 +60,7 @@ Partial Public Class BuiltinReports
                 ' example, "D:\Share" becomes "D:\Share <Access is denied> ". TYPE_FILE marks this
                 ' as a failure to list files; the subfolder failure below uses TYPE_FOLDER.
                 StoreFileProperties(MainTable, StrServerName, c1 & (" <" & strError1 & "> "), c3 & (" <" & strError1 & "> "), TYPE_FILE, targetDirectory & (" <" & strError1 & "> "), "", True)
-                StoreFolderSecurity(MtFKiZ, StrServerName, c1 & (" <" & strError1 & "> "), c3 & (" <" & strError1 & "> "), targetDirectory & (" <" & strError1 & "> "), "", "", "", "", "", "", "", "", True, "")
+                StoreFolderSecurity(mstrPermissionTable, StrServerName, c1 & (" <" & strError1 & "> "), c3 & (" <" & strError1 & "> "), targetDirectory & (" <" & strError1 & "> "), "", "", "", "", "", "", "", "", True, "")
             End If
         End If
         If fileEntries IsNot Nothing Then
@@ -103,7 +103,7 @@ Partial Public Class BuiltinReports
                 Dim c3 As String = String.Empty
                 Call GetErrorDetailsForSaving(False, ep, (targetDirectory), c1, c2, c3)
                 StoreFileProperties(MainTable, StrServerName, c1 & (" <" & strError3 & "> "), c3 & (" <" & strError3 & "> "), TYPE_FOLDER, targetDirectory & (" <" & strError3 & "> "), "", True)
-                StoreFolderSecurity(MtFKiZ, StrServerName, c1 & (" <" & strError3 & "> "), c3 & (" <" & strError3 & "> "), targetDirectory & (" <" & strError3 & "> "), "", "", "", "", "", "", "", "", True, "")
+                StoreFolderSecurity(mstrPermissionTable, StrServerName, c1 & (" <" & strError3 & "> "), c3 & (" <" & strError3 & "> "), targetDirectory & (" <" & strError3 & "> "), "", "", "", "", "", "", "", "", True, "")
             End If
         End If
         If subdirectoryEntries IsNot Nothing Then

@@ -460,29 +460,29 @@ Partial Public Class BuiltinReports
                             If iMWy = True Then
 
                                 StoreFileProperties(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
-                                StoreFolderSecurity(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
+                                StoreFolderSecurity(mstrPermissionTable, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
                             Else
 
                                 ' iMWy is read again after GetSelectedAccountsFromDB; on this
                                 ' branch a row is written only if it is True at that point.
-                                GetSelectedAccountsFromDB(ReportId, strShareUNCPath, MainTable, MtFKiZ)
+                                GetSelectedAccountsFromDB(ReportId, strShareUNCPath, MainTable, mstrPermissionTable)
 
                                 If iMWy = True Then
 
                                     StoreFileProperties(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
-                                    StoreFolderSecurity(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
+                                    StoreFolderSecurity(mstrPermissionTable, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
                                 End If
                             End If
                         Else
 
                             StoreFileProperties(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
-                            StoreFolderSecurity(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
+                            StoreFolderSecurity(mstrPermissionTable, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
 
                         End If
                     Else
 
                         StoreFileProperties(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
-                        StoreFolderSecurity(MtFKiZ, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
+                        StoreFolderSecurity(mstrPermissionTable, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
 
                     End If
                 End If

@@ -527,25 +527,25 @@ Partial Public Class BuiltinReports
             ' trimLongPath as False, so its paths are never shortened.
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 If IsArrayEmpty(permissions) AndAlso Not EDWS5Z Then
-                    StoreEffectivePermissionForUserOLEDB(MtFKiZ, AssignedServerName, shareName, folderName, folderPath, accountName, "", "", "", inheritanceType, "", "", "", False, accountStatus)
+                    StoreEffectivePermissionForUserOLEDB(mstrPermissionTable, AssignedServerName, shareName, folderName, folderPath, accountName, "", "", "", inheritanceType, "", "", "", False, accountStatus)
                 End If
                 If IsFullControlPermission(permissions) Then
                     If Not EDWS5Z Then
-                        StoreEffectivePermissionForUserOLEDB(MtFKiZ, AssignedServerName, shareName, folderName, folderPath, accountName, "Full control", "", "", inheritanceType, "", "", "", False, accountStatus)
+                        StoreEffectivePermissionForUserOLEDB(mstrPermissionTable, AssignedServerName, shareName, folderName, folderPath, accountName, "Full control", "", "", inheritanceType, "", "", "", False, accountStatus)
                     End If
                 ElseIf Not EDWS5Z Then
-                    StoreEffectivePermissionForUserOLEDB(MtFKiZ, AssignedServerName, shareName, folderName, folderPath, accountName, sbPermissionList.ToString, "", "", inheritanceType, "", "", "", False, accountStatus)
+                    StoreEffectivePermissionForUserOLEDB(mstrPermissionTable, AssignedServerName, shareName, folderName, folderPath, accountName, sbPermissionList.ToString, "", "", inheritanceType, "", "", "", False, accountStatus)
                 End If
             ElseIf ADConnectionManager.BackEndDatabase = NTFSAuditor_BackEnd_Type.SQLCE35DB Then
                 If IsArrayEmpty(permissions) AndAlso Not EDWS5Z Then
-                    StoreEffectivePermissionForUser(MtFKiZ, AssignedServerName, shareName, folderName, folderPath, accountName, "", "", "", accountStatus, inheritanceType, "", "", "", reportedValues)
+                    StoreEffectivePermissionForUser(mstrPermissionTable, AssignedServerName, shareName, folderName, folderPath, accountName, "", "", "", accountStatus, inheritanceType, "", "", "", reportedValues)
                 End If
                 If IsFullControlPermission(permissions) Then
                     If Not EDWS5Z Then
-                        StoreEffectivePermissionForUser(MtFKiZ, AssignedServerName, shareName, folderName, folderPath, accountName, "Full control", "", "", accountStatus, inheritanceType, "", "", "", reportedValues)
+                        StoreEffectivePermissionForUser(mstrPermissionTable, AssignedServerName, shareName, folderName, folderPath, accountName, "Full control", "", "", accountStatus, inheritanceType, "", "", "", reportedValues)
                     End If
                 ElseIf Not EDWS5Z Then
-                    StoreEffectivePermissionForUser(MtFKiZ, AssignedServerName, shareName, folderName, folderPath, accountName, sbPermissionList.ToString, "", "", accountStatus, inheritanceType, "", "", "", reportedValues)
+                    StoreEffectivePermissionForUser(mstrPermissionTable, AssignedServerName, shareName, folderName, folderPath, accountName, sbPermissionList.ToString, "", "", accountStatus, inheritanceType, "", "", "", reportedValues)
                 End If
             End If
 
@@ -557,7 +557,7 @@ Partial Public Class BuiltinReports
                     reportedValue = String.Join(";", reportedValues.ToArray)
                 End If
 
-                StoreFolderSecurity(MtFKiZ, reportedValue)
+                StoreFolderSecurity(mstrPermissionTable, reportedValue)
             End If
 
 

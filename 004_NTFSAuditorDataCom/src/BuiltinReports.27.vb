@@ -248,10 +248,10 @@ Partial Public Class BuiltinReports
                     EnumIncludeLeafList = Nothing
                 End If
                 Dim s As Int32 = -1
-                ' MtFKiZ is the table used for the "Same as parent" rows written by
+                ' mstrPermissionTable is the table used for the "Same as parent" rows written by
                 ' SearchSharedFolderObjectPermission. It is a field, so every scan on this
                 ' instance shares it.
-                MtFKiZ = strTableName1
+                mstrPermissionTable = strTableName1
                 SearchResultTableName = strTableName2
                 Dim enumerator1 As String = String.Empty
 
@@ -327,7 +327,7 @@ Partial Public Class BuiltinReports
 
                 End If
 
-                MtFKiZ = strTableName1
+                mstrPermissionTable = strTableName1
             End Sub)
     End Function
 
@@ -421,7 +421,7 @@ Partial Public Class BuiltinReports
 
                         StoreFileProperties(MainTable, SharePath, strShareName, StrShareLocalFolderName, strObjectType, FileObjectpath, strSpecialPermissions, False)
 
-                        Call StoreFolderSecurity(MtFKiZ, SharePath, strShareName, StrShareLocalFolderName, FileObjectpath, strTrusteeSid, strAceType, strIsInherited, strAceRight, strObjectType, "", "", "", False, "")
+                        Call StoreFolderSecurity(mstrPermissionTable, SharePath, strShareName, StrShareLocalFolderName, FileObjectpath, strTrusteeSid, strAceType, strIsInherited, strAceRight, strObjectType, "", "", "", False, "")
 
                     End If
 

@@ -16,8 +16,8 @@ Partial Public Class BuiltinReports
     Private fsTfN As Boolean
     Private ep As String
     Private mobjDomainConnectionManager As ConnectionManager
-    Private YLHfmZ As String
-    Private MtFKiZ As String
+    Private mstrVulnerabilityMainTable As String
+    Private mstrPermissionTable As String
     Private mblnHasRights As Boolean
     Private mblnDomainConnected As Boolean
 #End Region
@@ -36,7 +36,7 @@ Partial Public Class BuiltinReports
 
             Cursor.Current = Cursors.Arrow
             MainTable = strTableName1
-            MtFKiZ = strTableName2
+            mstrPermissionTable = strTableName2
             Me.DatabaseName = "NTFSSABR.ark"
 
 

@@ -198,7 +198,7 @@ Partial Public Class BuiltinReports
 
                     If tblBulkFolderDetailsQuery.Count > 0 Then
                         strBulkFolderDetailsQuery = String.Join(";", tblBulkFolderDetailsQuery.ToArray())
-                        InsertSearchBulkFolderSecuritySQL(MtFKiZ, strBulkFolderDetailsQuery)
+                        InsertSearchBulkFolderSecuritySQL(mstrPermissionTable, strBulkFolderDetailsQuery)
                     End If
                 End If
             End If

@@ -101,7 +101,7 @@ Partial Public Class BuiltinReports
                         PopulateDBWithBasicAccounts(ExcInh, strShareName, strShareFolderName, strFilePath, Username, InheritanceType, "", "", NotifyPropagateInh, ObjectType)
                     Else
 
-                        GetSelectedAccountsFromDB(ACEType, strShareUNCPath, MainTable, MtFKiZ)
+                        GetSelectedAccountsFromDB(ACEType, strShareUNCPath, MainTable, mstrPermissionTable)
 
                         ' iMWy is read again after the call, so the value it holds once the call
                         ' returns decides whether this path is recorded.

@@ -335,21 +335,21 @@ Partial Public Class BuiltinReports
                             ' two checks.
                             If iMWy Then
                                 StoreFolderProperties(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", strIsInherited, False)
-                                WriteReportData(MtFKiZ, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strIsInherited, strApplyTo, strIsIncludeSubfolder, strNTFSPermission, strAce, "", "", "", "", "", "", False, "")
+                                WriteReportData(mstrPermissionTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strIsInherited, strApplyTo, strIsIncludeSubfolder, strNTFSPermission, strAce, "", "", "", "", "", "", False, "")
                             Else
-                                GetSelectedAccountsFromDB(ReportId, strShareUNCPath, MainTable, MtFKiZ)
+                                GetSelectedAccountsFromDB(ReportId, strShareUNCPath, MainTable, mstrPermissionTable)
                                 If iMWy Then
                                     StoreFolderProperties(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", strIsInherited, False)
-                                    WriteReportData(MtFKiZ, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strIsInherited, strApplyTo, strIsIncludeSubfolder, strNTFSPermission, strAce, "", "", "", "", "", "", False, "")
+                                    WriteReportData(mstrPermissionTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strIsInherited, strApplyTo, strIsIncludeSubfolder, strNTFSPermission, strAce, "", "", "", "", "", "", False, "")
                                 End If
                             End If
                         Else
                             StoreFolderProperties(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", strIsInherited, False)
-                            WriteReportData(MtFKiZ, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strIsInherited, strApplyTo, strIsIncludeSubfolder, strNTFSPermission, strAce, "", "", "", "", "", "", False, "")
+                            WriteReportData(mstrPermissionTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strIsInherited, strApplyTo, strIsIncludeSubfolder, strNTFSPermission, strAce, "", "", "", "", "", "", False, "")
                         End If
                     Else
                         StoreFolderProperties(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", strIsInherited, False)
-                        WriteReportData(MtFKiZ, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strIsInherited, strApplyTo, strIsIncludeSubfolder, strNTFSPermission, strAce, "", "", "", "", "", "", False, "")
+                        WriteReportData(mstrPermissionTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strIsInherited, strApplyTo, strIsIncludeSubfolder, strNTFSPermission, strAce, "", "", "", "", "", "", False, "")
                     End If
                 End If
             End If
@@ -378,7 +378,7 @@ Partial Public Class BuiltinReports
                     End If
                     ' The final True marks both calls as error rows.
                     StoreFolderProperties(MainTable, strShareName, strShareFolderName & " <" & Ex & "> ", shareFolderCheck & " <" & Ex & "> ", strSharePath & " <" & Ex & "> ", strFolderOwner, "", strIsInherited, True)
-                    WriteReportData(MtFKiZ, strShareName, strShareFolderName & " <" & Ex & "> ", shareFolderCheck & " <" & Ex & "> ", strSharePath & " <" & Ex & "> ", strIsInherited, strApplyTo, strIsIncludeSubfolder, strNTFSPermission, strAce, "", "", "", "", "", "", True, "")
+                    WriteReportData(mstrPermissionTable, strShareName, strShareFolderName & " <" & Ex & "> ", shareFolderCheck & " <" & Ex & "> ", strSharePath & " <" & Ex & "> ", strIsInherited, strApplyTo, strIsIncludeSubfolder, strNTFSPermission, strAce, "", "", "", "", "", "", True, "")
 
                 End If
             End If
@@ -745,7 +745,7 @@ Partial Public Class BuiltinReports
 
                     End If
                 ElseIf Not boolisaccountFound Then
-                    WriteReportData(MtFKiZ, AssignedServerName, strShareFolderName, strFolderName, strFolderPath, strAccountName,
+                    WriteReportData(mstrPermissionTable, AssignedServerName, strShareFolderName, strFolderName, strFolderPath, strAccountName,
                                     strFilePermissions.ToString, strIsInherited, strApplyTo, strAccountCategary, strAccessControlType, strIncludeSIDValue, sbMembership.ToString, "", "", "", False, "")
                 End If
 
@@ -764,11 +764,11 @@ Partial Public Class BuiltinReports
 
                         GetMemebersOfGroup(strAccountName, AssignedServerName, strDomainName, strGroupDCName, strPassword, strFolderPath, strFolderName, strGroupMembers)
                     End If
-                    WriteReportData(MtFKiZ, AssignedServerName, strShareFolderName, strFolderName, strFolderPath, strAccountName,
+                    WriteReportData(mstrPermissionTable, AssignedServerName, strShareFolderName, strFolderName, strFolderPath, strAccountName,
                                     strFilePermissions.ToString, strIsInherited, strApplyTo, strAccountCategary, strAccessControlType, strIncludeSIDValue, sbMembership.ToString, sbMemberDetails.ToString, "", "", False, "")
                 Else
 
-                    WriteReportData(MtFKiZ, AssignedServerName, strShareFolderName, strFolderName, strFolderPath, strAccountName,
+                    WriteReportData(mstrPermissionTable, AssignedServerName, strShareFolderName, strFolderName, strFolderPath, strAccountName,
                                     strFilePermissions.ToString, strIsInherited, strApplyTo, strAccountCategary, strAccessControlType, strIncludeSIDValue, sbMembership.ToString, sbMemberDetails.ToString, "", "", False, "")
                 End If
 

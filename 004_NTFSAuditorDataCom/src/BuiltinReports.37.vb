@@ -25,10 +25,10 @@ Partial Public Class BuiltinReports
 
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Arrow
             ' All tables used by the comparison live in this fixed database file. MainTable and
-            ' MtFKiZ select the two tables within it.
+            ' mstrPermissionTable select the two tables within it.
             DatabaseName = "NTFSSACR.ark"
             MainTable = strTableName1
-            MtFKiZ = strTableName2
+            mstrPermissionTable = strTableName2
 
 
             If (ISEmpty(strExportFilePath) = False) Then

@@ -465,7 +465,7 @@ Partial Public Class BuiltinReports
 				' The "(B)" suffix on the folder path marks rows drawn from dtActual. Index 7
 				' is the change label and index 8 the ColorType value, and the call counter is
 				' passed along with them.
-				StoreComparisonFolderSecurityByPath(MtFKiZ, drc(RowA)(0) & "(B)", drc(RowA)(1), drc(RowA)(2), drc(RowA)(3), drc(RowA)(4), drc(RowA)(5), drc(RowA)(6), drc(RowA)(7), drc(RowA)(8), intCompareCount, False)
+				StoreComparisonFolderSecurityByPath(mstrPermissionTable, drc(RowA)(0) & "(B)", drc(RowA)(1), drc(RowA)(2), drc(RowA)(3), drc(RowA)(4), drc(RowA)(5), drc(RowA)(6), drc(RowA)(7), drc(RowA)(8), intCompareCount, False)
 			Next
 			' The dtExport side is written only after every "(B)" row is in dtCompareResult.
 			Dim drc1() As DataRow = dtActualMain.Select("", "UserName ASC")
@@ -475,7 +475,7 @@ Partial Public Class BuiltinReports
 
 			For RowB As Integer = 0 To drc1.Length - 1
 				' The "(C)" suffix marks rows drawn from dtExport.
-				StoreComparisonFolderSecurityByPath(MtFKiZ, drc1(RowB)(0) & "(C)", drc1(RowB)(1), drc1(RowB)(2), drc1(RowB)(3), drc1(RowB)(4), drc1(RowB)(5), drc1(RowB)(6), drc1(RowB)(7), drc1(RowB)(8), intCompareCount, False)
+				StoreComparisonFolderSecurityByPath(mstrPermissionTable, drc1(RowB)(0) & "(C)", drc1(RowB)(1), drc1(RowB)(2), drc1(RowB)(3), drc1(RowB)(4), drc1(RowB)(5), drc1(RowB)(6), drc1(RowB)(7), drc1(RowB)(8), intCompareCount, False)
 			Next
 		Catch ex As Exception
 			' Errors are logged and not rethrown, so the caller cannot tell a failed

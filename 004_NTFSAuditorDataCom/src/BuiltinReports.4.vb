@@ -248,7 +248,7 @@ Partial Public Class BuiltinReports
         Try
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Arrow
             MainTable = strTableName1
-            MtFKiZ = strTableName2
+            mstrPermissionTable = strTableName2
             DatabaseName = "NTFSSABR.ark"
 
             ' The loop stops one short of the upper bound, so the final slot is never read. Every

@@ -396,7 +396,7 @@ Partial Public Class BuiltinReports
                       ObjectPath,
                       strFullObjectName,
                       False)
-                            WriteReportData(MtFKiZ,
+                            WriteReportData(mstrPermissionTable,
                                                      ServerName,
                                                      ObjShare,
                                                      strFileName,
@@ -412,7 +412,7 @@ Partial Public Class BuiltinReports
                             GetSelectedAccountsFromDB(ReportId,
                               strShareUNCPath,
                               MainTable,
-                              MtFKiZ)
+                              mstrPermissionTable)
                             If iMWy Then
                                 StoreFileProperties(MainTable,
                            ServerName,
@@ -422,7 +422,7 @@ Partial Public Class BuiltinReports
                            ObjectPath,
                            strFullObjectName,
                            False)
-                                WriteReportData(MtFKiZ,
+                                WriteReportData(mstrPermissionTable,
                                                           ServerName,
                                                           ObjShare,
                                                           strFileName,
@@ -444,7 +444,7 @@ Partial Public Class BuiltinReports
                           ObjectPath,
                           strFullObjectName,
                           False)
-                        WriteReportData(MtFKiZ,
+                        WriteReportData(mstrPermissionTable,
                                                 ServerName,
                                                 ObjShare,
                                                 strFileName,
@@ -465,7 +465,7 @@ Partial Public Class BuiltinReports
                          ObjectPath,
                          strFullObjectName,
                          False)
-                    WriteReportData(MtFKiZ,
+                    WriteReportData(mstrPermissionTable,
                                              ServerName,
                                              ObjShare,
                                              strFileName,
@@ -501,7 +501,7 @@ Partial Public Class BuiltinReports
                          ObjectPath + " <" + StrError + "> ",
                          strFullObjectName,
                          True)
-                WriteReportData(MtFKiZ,
+                WriteReportData(mstrPermissionTable,
                                        ServerName,
                                        ObjShare + " <" + StrError + "> ",
                                        strFileName + " <" + StrError + "> ",

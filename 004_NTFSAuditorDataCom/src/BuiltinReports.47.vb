@@ -545,9 +545,9 @@ Partial Public Class BuiltinReports
 
                 Else
                     If disableflag = False Then
-                        ' Rows go to the table named by MtFKiZ. AssignedServerName equals
+                        ' Rows go to the table named by mstrPermissionTable. AssignedServerName equals
                         ' servername here because it was set at the start of this method.
-                        StoreBasicFileSecurity(MtFKiZ, AssignedServerName, sharename, foldername, folderpath, strObjectSIDValue, permissionStringBuilder.ToString(), strInherited, strApplyTo, strAccountTypeSIDValue, strAccessType, strObjectSIDCSV, sbFileSecurityDescTemp.ToString(), "", "", "", False, "")
+                        StoreBasicFileSecurity(mstrPermissionTable, AssignedServerName, sharename, foldername, folderpath, strObjectSIDValue, permissionStringBuilder.ToString(), strInherited, strApplyTo, strAccountTypeSIDValue, strAccessType, strObjectSIDCSV, sbFileSecurityDescTemp.ToString(), "", "", "", False, "")
                     End If
 
                 End If
@@ -555,7 +555,7 @@ Partial Public Class BuiltinReports
                 If disableflag = False Then
                     ' Without IncludeMember the Members column holds "Option not selected". For an
                     ' unknown account with IncludeMember on, it stays empty.
-                    StoreBasicFileSecurity(MtFKiZ, AssignedServerName, sharename, foldername, folderpath, strObjectSIDValue, permissionStringBuilder.ToString(), strInherited, strApplyTo, strAccountTypeSIDValue, strAccessType, strObjectSIDCSV, sbFileSecurityDescTemp.ToString(), strMemberCSV.ToString(), "", "", False, "")
+                    StoreBasicFileSecurity(mstrPermissionTable, AssignedServerName, sharename, foldername, folderpath, strObjectSIDValue, permissionStringBuilder.ToString(), strInherited, strApplyTo, strAccountTypeSIDValue, strAccessType, strObjectSIDCSV, sbFileSecurityDescTemp.ToString(), strMemberCSV.ToString(), "", "", False, "")
                 End If
             End If
 

@@ -501,7 +501,7 @@ Partial Public Class BuiltinReports
                         ' with itemsToAdd(intI), so the field must hold at least as many entries
                         ' as the list, or the index throws and the rest of this account's rows are
                         ' lost.
-                        Write2TableEffectiveDACPermission(MtFKiZ, AssignedServerName, shareFolder, displayFolderName, folderName, strFolderOwner, strSamAccName1, itemsToAdd(intI).ToString, _DACPermissions, False, connectAs)
+                        Write2TableEffectiveDACPermission(mstrPermissionTable, AssignedServerName, shareFolder, displayFolderName, folderName, strFolderOwner, strSamAccName1, itemsToAdd(intI).ToString, _DACPermissions, False, connectAs)
                         intI = intI + 1
                     Else
                         ' Empty entries write no row but still advance intI, so later entries stay

@@ -112,7 +112,7 @@ Partial Public Class BuiltinReports
                 strSubpathStr = SAME_AS_PARENT
                 strAccesssummary = YES
                 StoreFolderProperties(MainTable, StrServerName, StrShareName, StrTargeShareName, strFolderPath, StrFolderOwner, "", strSubpathStr, False)
-                StoreFolderSecurity(MtFKiZ, StrServerName, StrShareName, StrTargeShareName, strFolderPath, strSubpathStr, strFolderType, strAccesssummary, strTotalSubfolderCount, strFilesCount, "", "", "", False)
+                StoreFolderSecurity(mstrPermissionTable, StrServerName, StrShareName, StrTargeShareName, strFolderPath, strSubpathStr, strFolderType, strAccesssummary, strTotalSubfolderCount, strFilesCount, "", "", "", False)
             End If
         Catch ex As Exception
             ' ErrorMessage is filled only when Err.Number is nonzero. Error rows are added only in
@@ -149,7 +149,7 @@ Partial Public Class BuiltinReports
                 ' The final True argument marks these as error rows. The owner may still be empty
                 ' if the failure came before the owner lookup.
                 StoreFolderProperties(MainTable, StrServerName, StrShareName & " <" & ErrorMessage & "> ", StrTargeShareName & " <" & ErrorMessage & "> ", strFolderPath & " <" & ErrorMessage & "> ", StrFolderOwner, "", strSubpathStr, True)
-                StoreFolderSecurity(MtFKiZ, StrServerName, StrShareName & " <" & ErrorMessage & "> ", StrTargeShareName & " <" & ErrorMessage & "> ", strFolderPath & " <" & ErrorMessage & "> ", strSubpathStr, strFolderType, strAccesssummary, strTotalSubfolderCount, strFilesCount, "", "", "", True)
+                StoreFolderSecurity(mstrPermissionTable, StrServerName, StrShareName & " <" & ErrorMessage & "> ", StrTargeShareName & " <" & ErrorMessage & "> ", strFolderPath & " <" & ErrorMessage & "> ", strSubpathStr, strFolderType, strAccesssummary, strTotalSubfolderCount, strFilesCount, "", "", "", True)
             End If
         Finally
             ' The Finally block clears only the references. It does not undo rows that were

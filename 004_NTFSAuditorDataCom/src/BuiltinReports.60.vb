@@ -214,14 +214,14 @@ Partial Public Class BuiltinReports
                 ' non-empty part, so empty pieces from a leading or trailing '#' are skipped.
                 If blnhasMatches = False Then
                     If Not blnIsValidMatch = True Then
-                        StoreFolderSecurity(MtFKiZ, AssignedServerName, strShareOwner, strFileName, strFullName, strDomainAndName, strPermission, strIsInherited, ApplyTo, strAccountType, strAccessType, "", "Explicitly assigned", False)
+                        StoreFolderSecurity(mstrPermissionTable, AssignedServerName, strShareOwner, strFileName, strFullName, strDomainAndName, strPermission, strIsInherited, ApplyTo, strAccountType, strAccessType, "", "Explicitly assigned", False)
                     End If
                 ElseIf blnhasMatches = True Then
                     Dim strFinalPermissions As String() = Split(strInheritedPermissions, "#")
                     For Each strValue As String In strFinalPermissions
                         If Not String.IsNullOrEmpty(strValue) Then
                             If Not blnIsValidMatch = True Then
-                                StoreFolderSecurity(MtFKiZ, AssignedServerName, strShareOwner, strFileName, strFullName, strDomainAndName, strValue, strIsInherited, ApplyTo, strAccountType, strAccessType, "", "Explicitly assigned", False)
+                                StoreFolderSecurity(mstrPermissionTable, AssignedServerName, strShareOwner, strFileName, strFullName, strDomainAndName, strValue, strIsInherited, ApplyTo, strAccountType, strAccessType, "", "Explicitly assigned", False)
                             End If
                         End If
                     Next
@@ -229,7 +229,7 @@ Partial Public Class BuiltinReports
             ElseIf (id = ObjectType.WellKnownSid) Then
                 ' Well-known SIDs are written directly, with no account status lookup and no
                 ' filtering.
-                StoreFolderSecurity(MtFKiZ, AssignedServerName, strShareOwner, strFileName, strFullName, strDomainAndName, strPermission, strIsInherited, ApplyTo, strAccountType, strAccessType, "", "Explicitly assigned", False)
+                StoreFolderSecurity(mstrPermissionTable, AssignedServerName, strShareOwner, strFileName, strFullName, strDomainAndName, strPermission, strIsInherited, ApplyTo, strAccountType, strAccessType, "", "Explicitly assigned", False)
             End If
         Catch ex As Exception
             ' A failure is logged and ends this entry only; any rows already added stay in the
@@ -357,7 +357,7 @@ Partial Public Class BuiltinReports
                                     ' A direct member is credited to this group alone, e.g.
                                     ' "Inherited from:Admins", with no space after the colon.
                                     TraversalOrder = INHERITEDFRO & GroupName
-                                    StoreFolderSecurity(MtFKiZ, ServerName, ShareName, ShareFolderName, ShareFolderPath, DomainandName, Permissions, Inherited, ApplyTo, strAccountType, AccessType, "", TraversalOrder, False)
+                                    StoreFolderSecurity(mstrPermissionTable, ServerName, ShareName, ShareFolderName, ShareFolderPath, DomainandName, Permissions, Inherited, ApplyTo, strAccountType, AccessType, "", TraversalOrder, False)
                                     StoreUserInfo(ServerName, strUserSidValue, DomainandName, strAccountType, TraversalOrder)
                                 ElseIf (tmpbuf.SidUsage = 2) And (tmpbuf.SidUsage <> 5) Then
                                     ' Each nested group extends the chain, e.g. "Inherited
@@ -429,7 +429,7 @@ Partial Public Class BuiltinReports
                             ' A direct member is credited to this group alone, e.g. "Inherited
                             ' from:Admins".
                             TraversalOrder = INHERITEDFRO & GroupName
-                            StoreFolderSecurity(MtFKiZ, ServerName, ShareName, ShareFolderName, ShareFolderPath, DomainandName, Permissions, Inherited, ApplyTo, strAccountType, AccessType, "", TraversalOrder, False)
+                            StoreFolderSecurity(mstrPermissionTable, ServerName, ShareName, ShareFolderName, ShareFolderPath, DomainandName, Permissions, Inherited, ApplyTo, strAccountType, AccessType, "", TraversalOrder, False)
 
                             StoreUserInfo(ServerName, strUserSidValue, DomainandName, strAccountType, TraversalOrder)
 

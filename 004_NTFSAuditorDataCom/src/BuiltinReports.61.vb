@@ -120,9 +120,9 @@ Partial Public Class BuiltinReports
                                         strAccountType = strAccountType & " (Active)"
                                     End If
                                     ' Each user gets two writes with the same TraversalOrder: a
-                                    ' folder security row in table MtFKiZ and a StoreUserInfo
+                                    ' folder security row in table mstrPermissionTable and a StoreUserInfo
                                     ' entry under strUserSidValue.
-                                    StoreBasicFolderSecurityNestedGroups(MtFKiZ, strServerName, ShareName, ShareFolderName, ShareFolderPath, objOwnerEntry.Name, Permissions, Inherited, ApplyTo, strAccountType, AccessType, "", TraversalOrder, False)
+                                    StoreBasicFolderSecurityNestedGroups(mstrPermissionTable, strServerName, ShareName, ShareFolderName, ShareFolderPath, objOwnerEntry.Name, Permissions, Inherited, ApplyTo, strAccountType, AccessType, "", TraversalOrder, False)
                                     StoreUserInfo(strServerName, strUserSidValue, objOwnerEntry.Name, strAccountType, TraversalOrder)
                                 End If
                             Next
@@ -180,7 +180,7 @@ Partial Public Class BuiltinReports
                                                                 strAccountStatus = strAccountType0 & " (Active)"
                                                             End If
 
-                                                            StoreBasicFolderSecurityNestedGroups(MtFKiZ, strServerName, ShareName, ShareFolderName, ShareFolderPath, dvntityName, Permissions, Inherited, ApplyTo, strAccountStatus, AccessType, "", TraversalOrder, False)
+                                                            StoreBasicFolderSecurityNestedGroups(mstrPermissionTable, strServerName, ShareName, ShareFolderName, ShareFolderPath, dvntityName, Permissions, Inherited, ApplyTo, strAccountStatus, AccessType, "", TraversalOrder, False)
                                                             StoreUserInfo(strServerName, strUserSidValue, dvntityName, strAccountStatus, TraversalOrder)
                                                         End If
                                                     End If
@@ -343,7 +343,7 @@ Partial Public Class BuiltinReports
                                 Else
                                     strAccountStatus = strAccountType & " (Active)"
                                 End If
-                                StoreBasicFolderSecurityNestedGroups(MtFKiZ, strServerName, ShareName, ShareFolderName, ShareFolderPath, strEntityName, Permissions, Inherited, ApplyTo, strAccountStatus, Accesstype, "", TraversalOrder, False)
+                                StoreBasicFolderSecurityNestedGroups(mstrPermissionTable, strServerName, ShareName, ShareFolderName, ShareFolderPath, strEntityName, Permissions, Inherited, ApplyTo, strAccountStatus, Accesstype, "", TraversalOrder, False)
                                 StoreUserInfo(strServerName, strUserSidValue, strEntityName, strAccountStatus, TraversalOrder)
                             End If
                         End If

@@ -281,17 +281,17 @@ Partial Public Class BuiltinReports
                                         strMembers = item.Members
                                         strType = item.Type
                                         securityType = item.SubGroup
-                                        StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strGroupPath,
+                                        StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, AssignedServerName, strGroupPath,
                                        ReportPath, strPath, strAccResolvedFrom, sFolderBuilder.ToString(), strIsInherited, strApplyTo, strGroupName, strAccType,
                                        strAgeRule, sMembersBuilder.ToString(), strMembers.ToString(), strType.ToString(), securityType.ToString(), strSingleAccRights, False, "")
                                     Next
                                 Else
-                                    StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strGroupPath,
+                                    StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, AssignedServerName, strGroupPath,
                                         ReportPath, strPath, strAccResolvedFrom, sFolderBuilder.ToString(), strIsInherited, strApplyTo, strGroupName, strAccType,
                                         strAgeRule, sMembersBuilder.ToString(), strMembers.ToString(), strType.ToString(), securityType.ToString(), strSingleAccRights, False, "")
                                 End If
                             Else
-                                StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strGroupPath,
+                                StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, AssignedServerName, strGroupPath,
                                          ReportPath, strPath, strAccResolvedFrom, sFolderBuilder.ToString(), strIsInherited, strApplyTo, strGroupName, strAccType,
                                          strAgeRule, sMembersBuilder.ToString(), strMembers.ToString(), strType.ToString(), securityType.ToString(), strSingleAccRights, False, "")
                             End If
@@ -307,17 +307,17 @@ Partial Public Class BuiltinReports
                                 strMembers = item.Members
                                 strType = item.Type
                                 securityType = item.SubGroup
-                                StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strGroupPath,
+                                StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, AssignedServerName, strGroupPath,
                                        ReportPath, strPath, strAccResolvedFrom, sFolderBuilder.ToString(), strIsInherited, strApplyTo, strGroupName, strAccType,
                                        strAgeRule, sMembersBuilder.ToString(), strMembers.ToString(), strType.ToString(), securityType.ToString(), strSingleAccRights, False, "")
                             Next
                         Else
-                            StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strGroupPath,
+                            StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, AssignedServerName, strGroupPath,
                                        ReportPath, strPath, strAccResolvedFrom, sFolderBuilder.ToString(), strIsInherited, strApplyTo, strGroupName, strAccType,
                                        strAgeRule, sMembersBuilder.ToString(), strMembers.ToString(), strType.ToString(), securityType.ToString(), strSingleAccRights, False, "")
                         End If
                     Else
-                        StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strGroupPath,
+                        StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, AssignedServerName, strGroupPath,
                                       ReportPath, strPath, strAccResolvedFrom, sFolderBuilder.ToString(), strIsInherited, strApplyTo, strGroupName, strAccType,
                                       strAgeRule, sMembersBuilder.ToString(), strMembers.ToString(), strType.ToString(), securityType.ToString(), strSingleAccRights, False, "")
                     End If

@@ -206,8 +206,8 @@ Partial Public Class BuiltinReports
         Try
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Arrow
             ' The two table names are kept in fields for use while the shares are scanned.
-            YLHfmZ = strTableName1
-            MtFKiZ = strTableName2
+            mstrVulnerabilityMainTable = strTableName1
+            mstrPermissionTable = strTableName2
 
             ' The local store builds its file path from DatabaseName, so it must be set before any
             ' share is scanned.

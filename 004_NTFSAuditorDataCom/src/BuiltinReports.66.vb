@@ -104,7 +104,7 @@ Partial Public Class BuiltinReports
                     ' The same message is appended to the folder, server path and path columns.
                     ' The final True marks both rows as error rows.
                     StoreFolderProperties(Me.MainTable, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strDomainController, "", strTrustee, True)
-                    StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strTrustee, strAccessRights, strIsInherited, strApplyTo, strAccountType,
+                    StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strTrustee, strAccessRights, strIsInherited, strApplyTo, strAccountType,
                                                   "", "", "", "", "", "",
                                                   strScannedFolders, True, "")
                 End If
@@ -282,7 +282,7 @@ Partial Public Class BuiltinReports
                     ' The server column comes from AssignedServerName, taken from this path at the
                     ' top of the method. The folder column comes from strShareUNCPath, not from
                     ' strFolderName.
-                    StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName,
+                    StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, AssignedServerName,
                                                       strVulnerabilitiesFolder,
                                                         strShareServerPath, strPathName, strTrustee, objAccessMask.ToString(), strCsvIsInherited, strApplyDetails, strVulnerabilitiesDomain, strCsvPrivilege, strCsvUserNames, objAccessDetails.ToString(), strCsvFullNames.ToString(), strCsvEmpTitles.ToString(), strCsvDescriptions.ToString(), strReportFolderPath, False, "")
 
@@ -480,8 +480,8 @@ Skip_dir:
         Dim lngIndex As Integer
         Try
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Arrow
-            YLHfmZ = strTableName1
-            MtFKiZ = strTableName2
+            mstrVulnerabilityMainTable = strTableName1
+            mstrPermissionTable = strTableName2
             DatabaseName = "NTFSSASV.ark"
             For lngIndex = 0 To varShareFoldersList.GetUpperBound(0) - 1
                 ' Nothing here resets fsTfN. Once it is True, the remaining shares are not
@@ -738,7 +738,7 @@ Skip_dir:
                         End If
                     End If
                     StoreFolderProperties(Me.MainTable, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strDomainController, "", strTrustee, True)
-                    StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strTrustee, strAccessRights, strIsInherited, strApplyTo, strAccountType,
+                    StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, strServerName, strVulnerabilitiesFolder & " <" & msg & "> ", strVulnerabilitiesServerPath & " <" & msg & "> ", strFolderPath & " <" & msg & "> ", strTrustee, strAccessRights, strIsInherited, strApplyTo, strAccountType,
                                                   "", "", "", "", "", "",
                                                   strScannedFolders, True, "")
                 End If

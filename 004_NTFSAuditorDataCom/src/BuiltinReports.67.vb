@@ -10,7 +10,7 @@ Partial Public Class BuiltinReports
 
 #Region "NTFS Permissions for Disable Accounts"
     ''' <summary>
-    ''' Writes one row to the MtFKiZ table for each access rule on the folder whose account resolves
+    ''' Writes one row to the mstrPermissionTable table for each access rule on the folder whose account resolves
     ''' to exactly "User (Disabled)". Every other rule is read and then dropped. Any exception ends
     ''' the whole folder, but rows already written for earlier rules stay.
     ''' </summary>
@@ -177,7 +177,7 @@ Partial Public Class BuiltinReports
                 ' The match ignores case but must be exact, so types such as "Group (Disabled)"
                 ' are not written.
                 If String.Equals(strUserType, "User (Disabled)", StringComparison.InvariantCultureIgnoreCase) Then
-                    StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strShareFolderName, strObjectLocation, strObjectPath,
+                    StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, AssignedServerName, strShareFolderName, strObjectLocation, strObjectPath,
             strAccountName, strAccessTypes.ToString, strInherited, strApplyTo, strUserType, strAccessType, strUserGroups, bld.ToString, strDomainControllerName.ToString,
             strGroupAccountInfo.ToString, strMemberOf.ToString, strFileSystemType, False, "")
 
@@ -222,10 +222,10 @@ Partial Public Class BuiltinReports
         Try
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Arrow
 
-            ' MtFKiZ names the table that ni writes to in both the disabled-account and
+            ' mstrPermissionTable names the table that ni writes to in both the disabled-account and
             ' destructive-access passes.
-            YLHfmZ = strTableName1
-            MtFKiZ = strTableName2
+            mstrVulnerabilityMainTable = strTableName1
+            mstrPermissionTable = strTableName2
 
             DatabaseName = "NTFSSASV.ark"
 
@@ -496,7 +496,7 @@ Partial Public Class BuiltinReports
                     ' column. The final True differs from the normal MainTable write, which passes
                     ' False.
                     StoreFolderProperties(MainTable, strServerName, strShareName & " <" & ErrorInformation & "> ", strUserWithDomain & " <" & ErrorInformation & "> ", strFolderpath & " <" & ErrorInformation & "> ", strFolderacRules, "", strGroupAccountInfo, True)
-                    StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, strServerName, strShareName & " <" & ErrorInformation & "> ", strUserWithDomain & " <" & ErrorInformation & "> ", strFolderpath & " <" & ErrorInformation & "> ", strGroupAccountInfo, strUserType, strUserGroups, strApplyTo, strObjectType,
+                    StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, strServerName, strShareName & " <" & ErrorInformation & "> ", strUserWithDomain & " <" & ErrorInformation & "> ", strFolderpath & " <" & ErrorInformation & "> ", strGroupAccountInfo, strUserType, strUserGroups, strApplyTo, strObjectType,
                          "", "", "", "", "", "", strFileSystemType, True, "")
                 End If
             End If

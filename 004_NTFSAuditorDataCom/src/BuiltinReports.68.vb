@@ -21,7 +21,7 @@ Partial Public Class BuiltinReports
 
     ''' <summary>
     ''' Reports the Allow entries on one folder that grant Full Control, Delete or Modify. Each
-    ''' finding goes to the MtFKiZ table. With members included, one row is written per group
+    ''' finding goes to the mstrPermissionTable table. With members included, one row is written per group
     ''' member. If anything throws, the error is logged and the remaining rules of this folder are
     ''' skipped.
     ''' </summary>
@@ -298,13 +298,13 @@ Partial Public Class BuiltinReports
                                                 strMembers = member.Members
                                                 strMemberType = member.Type
                                                 subgroupmembers = member.SubGroup
-                                                Call StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
+                                                Call StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
                                             Next
                                         Else
-                                            Call StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
+                                            Call StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
                                         End If
                                     Else
-                                        Call StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
+                                        Call StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
                                     End If
                                 ElseIf ExceptionalPermission.Contains("Delete") = True Or ExceptionalPermission.Contains("Modify") = True Then
                                     If IncludeMember = True Then
@@ -313,13 +313,13 @@ Partial Public Class BuiltinReports
                                                 strMembers = member.Members
                                                 strMemberType = member.Type
                                                 subgroupmembers = member.SubGroup
-                                                Call StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
+                                                Call StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
                                             Next
                                         Else
-                                            Call StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
+                                            Call StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
                                         End If
                                     Else
-                                        Call StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
+                                        Call StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
                                     End If
                                 End If
                                 Exit For
@@ -333,13 +333,13 @@ Partial Public Class BuiltinReports
                                         strMembers = member.Members
                                         strMemberType = member.Type
                                         subgroupmembers = member.SubGroup
-                                        Call StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
+                                        Call StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
                                     Next
                                 Else
-                                    Call StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
+                                    Call StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
                                 End If
                             Else
-                                Call StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
+                                Call StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
                             End If
                         ElseIf ExceptionalPermission.Contains("Delete") = True Or ExceptionalPermission.Contains("Modify") = True Then
                             If IncludeMember = True Then
@@ -348,13 +348,13 @@ Partial Public Class BuiltinReports
                                         strMembers = member.Members
                                         strMemberType = member.Type
                                         subgroupmembers = member.SubGroup
-                                        Call StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
+                                        Call StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
                                     Next
                                 Else
-                                    Call StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
+                                    Call StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
                                 End If
                             Else
-                                Call StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
+                                Call StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, AssignedServerName, strRootFolder, argSourceFolderName, argShareFolderName, strUnResolvedSIDValue, sb.ToString, strIsInherited, strAppliesTo, strGrouporUser, strPermissionType, strItemName, sbPermissions.ToString, strMembers.ToString, strMemberType.ToString, subgroupmembers.ToString, Plevel, False, "")
                             End If
                         End If
                     End If
@@ -402,8 +402,8 @@ Partial Public Class BuiltinReports
         Try
 
             Cursor.Current = Cursors.Arrow
-            YLHfmZ = strTableName1
-            MtFKiZ = strTableName2
+            mstrVulnerabilityMainTable = strTableName1
+            mstrPermissionTable = strTableName2
             DatabaseName = "NTFSSASV.ark"
 
             ' The loop runs from 0 to GetUpperBound(0) - 1. Every parallel list must have at least

@@ -62,7 +62,7 @@ Partial Public Class BuiltinReports
             ' The folder step's writers read the tables and the database from these, as the other
             ' reports' collectors set them.
             MainTable = strTableName1
-            MtFKiZ = strTableName2
+            mstrPermissionTable = strTableName2
             DatabaseName = "NTFSSABR.ark"
             Dim strCompletedMessage As String = "Successfully completed effective permissions for Share folders."
             Dim strSuffix As String = ""
@@ -278,11 +278,11 @@ Partial Public Class BuiltinReports
                                     GroupName = memberItem.Members
                                     GroupType = memberItem.Type
                                     SubGroup = memberItem.SubGroup
-                                    StoreFolderSecurity(oledbConn, sqlConn, MtFKiZ, memberInfo.ServerName, memberInfo.strShareName, memberInfo.strFolderName, memberInfo.strFolderPath, memberInfo.strSidValue, memberInfo.strPermission, "", "", memberInfo.strAccessType, GroupName, GroupType, SubGroup, False, "", memberInfo.strAccountType)
+                                    StoreFolderSecurity(oledbConn, sqlConn, mstrPermissionTable, memberInfo.ServerName, memberInfo.strShareName, memberInfo.strFolderName, memberInfo.strFolderPath, memberInfo.strSidValue, memberInfo.strPermission, "", "", memberInfo.strAccessType, GroupName, GroupType, SubGroup, False, "", memberInfo.strAccountType)
 
                                 Next
                             Else
-                                StoreFolderSecurity(oledbConn, sqlConn, MtFKiZ, memberInfo.ServerName, memberInfo.strShareName, memberInfo.strFolderName, memberInfo.strFolderPath, memberInfo.strSidValue, memberInfo.strPermission, "", "", memberInfo.strAccessType, "", "", "", False, "", memberInfo.strAccountType)
+                                StoreFolderSecurity(oledbConn, sqlConn, mstrPermissionTable, memberInfo.ServerName, memberInfo.strShareName, memberInfo.strFolderName, memberInfo.strFolderPath, memberInfo.strSidValue, memberInfo.strPermission, "", "", memberInfo.strAccessType, "", "", "", False, "", memberInfo.strAccountType)
                             End If
 
                         End If
@@ -452,23 +452,23 @@ Partial Public Class BuiltinReports
 
                                 If (iMWy = True) Then
                                     StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
-                                    StoreFolderSecurity(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
+                                    StoreFolderSecurity(mstrPermissionTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
                                 Else
-                                    GetSelectedAccountsFromDB(ReportId, strShareUNCPath, MainTable, MtFKiZ)
+                                    GetSelectedAccountsFromDB(ReportId, strShareUNCPath, MainTable, mstrPermissionTable)
                                     If (iMWy = True) Then
                                         StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
-                                        StoreFolderSecurity(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
+                                        StoreFolderSecurity(mstrPermissionTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
 
                                     End If
                                 End If
                             Else
                                 StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
-                                StoreFolderSecurity(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
+                                StoreFolderSecurity(mstrPermissionTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
                             End If
                         Else
 
                             StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
-                            StoreFolderSecurity(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
+                            StoreFolderSecurity(mstrPermissionTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
 
                         End If
 
@@ -564,23 +564,23 @@ Partial Public Class BuiltinReports
 
                                 If (iMWy = True) Then
                                     StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
-                                    StoreFolderSecurity(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
+                                    StoreFolderSecurity(mstrPermissionTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
                                 Else
-                                    GetSelectedAccountsFromDB(ReportId, strShareUNCPath, MainTable, MtFKiZ)
+                                    GetSelectedAccountsFromDB(ReportId, strShareUNCPath, MainTable, mstrPermissionTable)
                                     If (iMWy = True) Then
                                         StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
-                                        StoreFolderSecurity(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
+                                        StoreFolderSecurity(mstrPermissionTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
 
                                     End If
                                 End If
                             Else
                                 StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
-                                StoreFolderSecurity(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
+                                StoreFolderSecurity(mstrPermissionTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
                             End If
                         Else
 
                             StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
-                            StoreFolderSecurity(MtFKiZ, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
+                            StoreFolderSecurity(mstrPermissionTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
 
                         End If
 
@@ -1251,11 +1251,11 @@ Partial Public Class BuiltinReports
                                     GroupName = memberItem.Members
                                     GroupType = memberItem.Type
                                     SubGroup = memberItem.SubGroup
-                                    StoreFolderSecurity(oledbConn, sqlConn, MtFKiZ, memberInfo.ServerName, memberInfo.strShareName, memberInfo.strFolderName, memberInfo.strFolderPath, memberInfo.strSidValue, memberInfo.strPermission, "", "", memberInfo.strAccessType, GroupName, GroupType, SubGroup, False, memberInfo.strAccountType)
+                                    StoreFolderSecurity(oledbConn, sqlConn, mstrPermissionTable, memberInfo.ServerName, memberInfo.strShareName, memberInfo.strFolderName, memberInfo.strFolderPath, memberInfo.strSidValue, memberInfo.strPermission, "", "", memberInfo.strAccessType, GroupName, GroupType, SubGroup, False, memberInfo.strAccountType)
 
                                 Next
                             Else
-                                StoreFolderSecurity(oledbConn, sqlConn, MtFKiZ, memberInfo.ServerName, memberInfo.strShareName, memberInfo.strFolderName, memberInfo.strFolderPath, memberInfo.strSidValue, memberInfo.strPermission, "", "", memberInfo.strAccessType, "", "", "", False, memberInfo.strAccountType)
+                                StoreFolderSecurity(oledbConn, sqlConn, mstrPermissionTable, memberInfo.ServerName, memberInfo.strShareName, memberInfo.strFolderName, memberInfo.strFolderPath, memberInfo.strSidValue, memberInfo.strPermission, "", "", memberInfo.strAccessType, "", "", "", False, memberInfo.strAccountType)
                             End If
 
                         End If

@@ -122,9 +122,9 @@ Partial Public Class BuiltinReports
                     ' and True as the last argument. Its result is not checked.
                     StoreFolderProperties(Me.MainTable, strServerName, pstrShareName & " <" & vError & "> ", strServer & " <" & vError & "> ", strFolderPath & " <" & vError & "> ", strPath, "", FileGroup, True)
 
-                    ' Brackets are required because Of is a reserved word in Visual Basic. MtFKiZ
+                    ' Brackets are required because Of is a reserved word in Visual Basic. mstrPermissionTable
                     ' holds strTableName2 from VulnerabilitiesSharesForNestedGroupMembers.
-                    [of](Me.MtFKiZ, strServerName, pstrShareName & " <" & vError & "> ", strServer & " <" & vError & "> ", strFolderPath & " <" & vError & "> ", FileGroup, pstrRestrictCount, pstrAccessRight, pstrServerName, strAccount, "", "", "", False, strFolderLevel, "", "")
+                    [of](Me.mstrPermissionTable, strServerName, pstrShareName & " <" & vError & "> ", strServer & " <" & vError & "> ", strFolderPath & " <" & vError & "> ", FileGroup, pstrRestrictCount, pstrAccessRight, pstrServerName, strAccount, "", "", "", False, strFolderLevel, "", "")
 
                 End If
             End If
@@ -573,8 +573,8 @@ Partial Public Class BuiltinReports
         Dim strServerName As String = String.Empty
         Try
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Arrow
-            YLHfmZ = strTableName1
-            MtFKiZ = strTableName2
+            mstrVulnerabilityMainTable = strTableName1
+            mstrPermissionTable = strTableName2
             DatabaseName = "NTFSSASV.ark"
             Dim i As Integer
             ' The last element of varShareFoldersList is never processed. For indices 0 to 4 the

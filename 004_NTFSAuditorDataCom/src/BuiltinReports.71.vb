@@ -156,7 +156,7 @@ Partial Public Class BuiltinReports
                 StoreFolderProperties(MainTable, FileName, ShareFolderName & " <" & exMessage & "> ", ErString & " <" & exMessage & "> ", FolderName & " <" & exMessage & "> ", invString, "", rwstring, True)
 
 
-                StoreBasicFolderSecurityNestedGroups(MtFKiZ, FileName, ShareFolderName & " <" & exMessage & "> ", ErString & " <" & exMessage & "> ", FolderName & " <" & exMessage & "> ", rwstring, inhstring, InheritedFromPath, InheritedFromName, TraversingOrder, "", "", "", True)
+                StoreBasicFolderSecurityNestedGroups(mstrPermissionTable, FileName, ShareFolderName & " <" & exMessage & "> ", ErString & " <" & exMessage & "> ", FolderName & " <" & exMessage & "> ", rwstring, inhstring, InheritedFromPath, InheritedFromName, TraversingOrder, "", "", "", True)
 
             End If
 
@@ -615,7 +615,7 @@ Partial Public Class BuiltinReports
                                     ' walked.
                                     TraversalOrder = GroupName
 
-                                    StoreBasicFolderSecurityNestedGroups(MtFKiZ, ServerName, ShareName, ShareFolderName, ShareFolderPath, MemberName, Permissions, Inherited, ApplyTo, ObjectType, AccessType, "", TraversalOrder, False)
+                                    StoreBasicFolderSecurityNestedGroups(mstrPermissionTable, ServerName, ShareName, ShareFolderName, ShareFolderPath, MemberName, Permissions, Inherited, ApplyTo, ObjectType, AccessType, "", TraversalOrder, False)
 
 
                                 ElseIf (LocalGrpInfo2.SidUsage = NTFSSecurityManagementSuiteCommon.mGlob.SID_NAME_USAGE.SidTypeGroup) And (LocalGrpInfo2.SidUsage <> NTFSSecurityManagementSuiteCommon.mGlob.SID_NAME_USAGE.SidTypeWellKnownGroup) Then
@@ -725,7 +725,7 @@ Partial Public Class BuiltinReports
 
                             TraversalOrder = GroupName
 
-                            StoreBasicFolderSecurityNestedGroups(MtFKiZ, ServerName, ShareName, ShareFolderName, ShareFolderPath, gName, Permissions, Inherited, ApplyTo, ObjectType, AccessType, "", TraversalOrder, False)
+                            StoreBasicFolderSecurityNestedGroups(mstrPermissionTable, ServerName, ShareName, ShareFolderName, ShareFolderPath, gName, Permissions, Inherited, ApplyTo, ObjectType, AccessType, "", TraversalOrder, False)
 
                         ElseIf (lgrInfo2.SidUsage = NTFSSecurityManagementSuiteCommon.mGlob.SID_NAME_USAGE.SidTypeGroup) And (lgrInfo2.SidUsage <> NTFSSecurityManagementSuiteCommon.mGlob.SID_NAME_USAGE.SidTypeWellKnownGroup) Then
 

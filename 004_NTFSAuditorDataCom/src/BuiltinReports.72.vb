@@ -148,7 +148,7 @@ Partial Public Class BuiltinReports
                         Else
                             OjectStatus = account_Type + " (Active)"
                         End If
-                        StoreBasicFolderSecurityNestedGroupsForVulnerabilities(MtFKiZ, strServerName, ShareName, ShareFolderName, ShareFolderPath, objmember.Name, _
+                        StoreBasicFolderSecurityNestedGroupsForVulnerabilities(mstrPermissionTable, strServerName, ShareName, ShareFolderName, ShareFolderPath, objmember.Name, _
                                                                            Permissions, Inherited, ApplyTo, OjectStatus, AccessType, "", TraversalOrder, SharefolderPathType)
                     End If
                 Next
@@ -191,7 +191,7 @@ Partial Public Class BuiltinReports
                                                 Else
                                                     OjectStatus = PrimaryAccountType + " (Active)"
                                                 End If
-                                                StoreBasicFolderSecurityNestedGroupsForVulnerabilities(MtFKiZ, strServerName, ShareName, ShareFolderName, ShareFolderPath, PrimaryGroupName, Permissions, _
+                                                StoreBasicFolderSecurityNestedGroupsForVulnerabilities(mstrPermissionTable, strServerName, ShareName, ShareFolderName, ShareFolderPath, PrimaryGroupName, Permissions, _
                                                               Inherited, ApplyTo, OjectStatus, AccessType, "", TraversalOrder, SharefolderPathType)
                                             End If
                                         End If
@@ -317,7 +317,7 @@ Partial Public Class BuiltinReports
                                 Else
                                     OjectStatus = account_Type + " (Active)"
                                 End If
-                                StoreBasicFolderSecurityNestedGroupsForVulnerabilities(MtFKiZ, strServerName, ShareName, ShareFolderName, ShareFolderPath, AccountName, Permissions, _
+                                StoreBasicFolderSecurityNestedGroupsForVulnerabilities(mstrPermissionTable, strServerName, ShareName, ShareFolderName, ShareFolderPath, AccountName, Permissions, _
                                                                         Inherited, ApplyTo, OjectStatus, Accesstype, "", TraversalOrder, SharefolderPathType)
                             End If
                         End If

@@ -265,9 +265,9 @@ Partial Public Class BuiltinReports
 
                 ' accountStatusText is passed as the optional accountType argument, so it lands in
                 ' the "Account Type" column.
-                [Of](MtFKiZ, AssignedServerName, shareName, folderName, folderPath, accountName, "Full control", "", "", permissionType, "", "", "", False, objectType, , accountStatusText)
+                [Of](mstrPermissionTable, AssignedServerName, shareName, folderName, folderPath, accountName, "Full control", "", "", permissionType, "", "", "", False, objectType, , accountStatusText)
             Else
-                [Of](MtFKiZ, AssignedServerName, shareName, folderName, folderPath, accountName, permissionText.ToString, "", "", permissionType, "", "", "", False, objectType, , accountStatusText)
+                [Of](mstrPermissionTable, AssignedServerName, shareName, folderName, folderPath, accountName, permissionText.ToString, "", "", permissionType, "", "", "", False, objectType, , accountStatusText)
 
             End If
 

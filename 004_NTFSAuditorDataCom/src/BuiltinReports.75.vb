@@ -201,10 +201,10 @@ Partial Public Class BuiltinReports
                                 dyMem = colRecord.Members
                                 dyMemType = colRecord.Type
                                 Subgr = colRecord.SubGroup
-                                [Of](MtFKiZ, AssignedServerName, ShareFolder, parent, Path, strMemberName, "Full control", "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
+                                [Of](mstrPermissionTable, AssignedServerName, ShareFolder, parent, Path, strMemberName, "Full control", "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
                             Next
                         Else
-                            [Of](MtFKiZ, AssignedServerName, ShareFolder, parent, Path, strMemberName, "Full control", "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
+                            [Of](mstrPermissionTable, AssignedServerName, ShareFolder, parent, Path, strMemberName, "Full control", "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
                         End If
                     Else
                         If ef.Count > 0 Then
@@ -212,10 +212,10 @@ Partial Public Class BuiltinReports
                                 dyMem = colRecord.Members
                                 dyMemType = colRecord.Type
                                 Subgr = colRecord.SubGroup
-                                [Of](MtFKiZ, AssignedServerName, ShareFolder, parent, Path, strMemberName, strGroup.ToString(), "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
+                                [Of](mstrPermissionTable, AssignedServerName, ShareFolder, parent, Path, strMemberName, strGroup.ToString(), "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
                             Next
                         Else
-                            [Of](MtFKiZ, AssignedServerName, ShareFolder, parent, Path, strMemberName, strGroup.ToString(), "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
+                            [Of](mstrPermissionTable, AssignedServerName, ShareFolder, parent, Path, strMemberName, strGroup.ToString(), "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
                         End If
                     End If
                 End If
@@ -296,8 +296,8 @@ Partial Public Class BuiltinReports
 
             Cursor.Current = Cursors.Arrow
 
-            YLHfmZ = strTableName1
-            MtFKiZ = strTableName2
+            mstrVulnerabilityMainTable = strTableName1
+            mstrPermissionTable = strTableName2
             DatabaseName = "NTFSSASV.ark"
             For i = 0 To varShareFoldersList.GetUpperBound(0) - 1
                 ' The stop flag is checked before each share, so a stop ends all remaining shares.
@@ -560,8 +560,8 @@ Partial Public Class BuiltinReports
                 StoreFolderProperties(MainTable, ShareFolder, strFolderName & " <" & strErrorDescription & "> ", strShareFolder1 & " <" & strErrorDescription & "> ", Path & " <" & strErrorDescription & "> ", convertedACEs, "", strNotInHeritedACEs,
                                                                 True)
                 ' The folder error row goes to MainTable and the effective-access error row to
-                ' MtFKiZ, the second table name given for this scan.
-                StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, ShareFolder, strFolderName & " <" & strErrorDescription & "> ", strShareFolder1 & " <" & strErrorDescription & "> ", Path & " <" & strErrorDescription & "> ", strNotInHeritedACEs, convertedDenieAces, strNotInHeritedDeniedAces, strParentPath, ParentFolderName, "", "", "", "", "", "", "", True, "")
+                ' mstrPermissionTable, the second table name given for this scan.
+                StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, ShareFolder, strFolderName & " <" & strErrorDescription & "> ", strShareFolder1 & " <" & strErrorDescription & "> ", Path & " <" & strErrorDescription & "> ", strNotInHeritedACEs, convertedDenieAces, strNotInHeritedDeniedAces, strParentPath, ParentFolderName, "", "", "", "", "", "", "", True, "")
             End If
 
         Finally

@@ -298,15 +298,15 @@ Partial Public Class BuiltinReports
                             memberName = groupMember.Members
                             memberType = groupMember.Type
                             subGroupName = groupMember.SubGroup
-                            StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, shareName, displayPath, folderPath, accountName, permissionBuilder.ToString, inherited, applyTo, _
+                            StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, AssignedServerName, shareName, displayPath, folderPath, accountName, permissionBuilder.ToString, inherited, applyTo, _
                                objectTypeText, accessType, accountState, appendBuilder.ToString(), memberName.ToString, memberType.ToString, subGroupName.ToString, permissionText, False, "")
                         Next
                     Else
-                        StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, shareName, displayPath, folderPath, accountName, permissionBuilder.ToString, inherited, applyTo, _
+                        StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, AssignedServerName, shareName, displayPath, folderPath, accountName, permissionBuilder.ToString, inherited, applyTo, _
                            objectTypeText, accessType, accountState, appendBuilder.ToString(), memberName.ToString, memberType.ToString, subGroupName.ToString, permissionText, False, "")
                     End If
                 Else
-                    StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, shareName, displayPath, folderPath, accountName, permissionBuilder.ToString, inherited, applyTo, _
+                    StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, AssignedServerName, shareName, displayPath, folderPath, accountName, permissionBuilder.ToString, inherited, applyTo, _
                        objectTypeText, accessType, accountState, appendBuilder.ToString(), memberName.ToString, memberType.ToString, subGroupName.ToString, permissionText, False, "")
                 End If
                 ef.Clear()

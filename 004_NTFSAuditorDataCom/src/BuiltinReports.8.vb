@@ -147,21 +147,21 @@ Partial Public Class BuiltinReports
                     If String.Equals(ReportId, "Report225", StringComparison.InvariantCultureIgnoreCase) Then
                         If iMWy Then
                             StoreFileProperties(MainTable, ServerName, ShareFolderName, strfilename, strType, UNCFilePath, ownerName, False)
-                            StoreFolderSecurity(MtFKiZ, ServerName, ShareFolderName, strfilename, UNCFilePath, inheritance, accessRules, inheritedFlag, sids, "", "", "", "", False, "")
+                            StoreFolderSecurity(mstrPermissionTable, ServerName, ShareFolderName, strfilename, UNCFilePath, inheritance, accessRules, inheritedFlag, sids, "", "", "", "", False, "")
                         Else
-                            GetSelectedAccountsFromDB(ReportId, strShareUNCPath, MainTable, MtFKiZ)
+                            GetSelectedAccountsFromDB(ReportId, strShareUNCPath, MainTable, mstrPermissionTable)
                             If iMWy Then
                                 StoreFileProperties(MainTable, ServerName, ShareFolderName, strfilename, strType, UNCFilePath, ownerName, False)
-                                StoreFolderSecurity(MtFKiZ, ServerName, ShareFolderName, strfilename, UNCFilePath, inheritance, accessRules, inheritedFlag, sids, "", "", "", "", False, "")
+                                StoreFolderSecurity(mstrPermissionTable, ServerName, ShareFolderName, strfilename, UNCFilePath, inheritance, accessRules, inheritedFlag, sids, "", "", "", "", False, "")
                             End If
                         End If
                     Else
                         StoreFileProperties(MainTable, ServerName, ShareFolderName, strfilename, strType, UNCFilePath, ownerName, False)
-                        StoreFolderSecurity(MtFKiZ, ServerName, ShareFolderName, strfilename, UNCFilePath, inheritance, accessRules, inheritedFlag, sids, "", "", "", "", False, "")
+                        StoreFolderSecurity(mstrPermissionTable, ServerName, ShareFolderName, strfilename, UNCFilePath, inheritance, accessRules, inheritedFlag, sids, "", "", "", "", False, "")
                     End If
                 Else
                     StoreFileProperties(MainTable, ServerName, ShareFolderName, strfilename, strType, UNCFilePath, ownerName, False)
-                    StoreFolderSecurity(MtFKiZ, ServerName, ShareFolderName, strfilename, UNCFilePath, inheritance, accessRules, inheritedFlag, sids, "", "", "", "", False, "")
+                    StoreFolderSecurity(mstrPermissionTable, ServerName, ShareFolderName, strfilename, UNCFilePath, inheritance, accessRules, inheritedFlag, sids, "", "", "", "", False, "")
                 End If
             End If
 

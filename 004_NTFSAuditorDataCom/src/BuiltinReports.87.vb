@@ -229,7 +229,7 @@ NextFolder:
                     ' The exception message is appended as " <message> " to each path field so the
                     ' row shows why it failed.
                     StoreFileProperties(MainTable, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", TYPE_FILE, FolderPath & " <" & strErrMsg & "> ", "", True)
-                    StoreFolderSecurity(MtFKiZ, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", FolderPath & " <" & strErrMsg & "> ", "", "", "", "", "", "", "", "", True, "")
+                    StoreFolderSecurity(mstrPermissionTable, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", FolderPath & " <" & strErrMsg & "> ", "", "", "", "", "", "", "", "", True, "")
                 End If
             End Try
         End If
@@ -334,10 +334,10 @@ NextFolder:
             ' the ku or dRzdM path taken above.
             If PowerSearch = True Then
                 StoreFileProperties(MainTable, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", TYPE_FOLDER, FolderPath & " <" & strErrMsg & "> ", "", True)
-                StoreFolderSecurity(MtFKiZ, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", FolderPath & " <" & strErrMsg & "> ", "", "", "", "", "", "", "", "", True, "")
+                StoreFolderSecurity(mstrPermissionTable, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", FolderPath & " <" & strErrMsg & "> ", "", "", "", "", "", "", "", "", True, "")
             Else
                 StoreFolderProperties(MainTable, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", FolderPath & " <" & strErrMsg & "> ", "", "", "", True)
-                rjCYM(MtFKiZ, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", FolderPath & " <" & strErrMsg & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                rjCYM(mstrPermissionTable, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", FolderPath & " <" & strErrMsg & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
             End If
         End Try
 

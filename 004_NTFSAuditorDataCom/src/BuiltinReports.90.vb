@@ -159,7 +159,7 @@ Partial Public Class BuiltinReports
                         ' same three texts also go to the logger table below.
                         Call StoreFolderProperties(Me.MainTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", True)
 
-                        Call StoreBasicFileSecurity(Me.MtFKiZ, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                        Call StoreBasicFileSecurity(Me.mstrPermissionTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
                     End If
 
@@ -216,7 +216,7 @@ ContinueLabel:
                 End If
 
                 Call StoreFolderProperties(Me.MainTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", True)
-                Call StoreBasicFileSecurity(Me.MtFKiZ, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                Call StoreBasicFileSecurity(Me.mstrPermissionTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
 
@@ -352,7 +352,7 @@ ContinueLabel:
                         End If
 
                         Call StoreFolderProperties(Me.MainTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", True)
-                        Call StoreBasicFileSecurity(Me.MtFKiZ, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                        Call StoreBasicFileSecurity(Me.mstrPermissionTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
                     End If
 
@@ -404,7 +404,7 @@ ContinueLabel:
                 End If
 
                 Call StoreFolderProperties(Me.MainTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", True)
-                Call StoreBasicFileSecurity(Me.MtFKiZ, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                Call StoreBasicFileSecurity(Me.mstrPermissionTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
 
@@ -537,7 +537,7 @@ ContinueLabel:
                         End If
 
                         Call StoreFolderProperties(Me.MainTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", True)
-                        Call StoreBasicFileSecurity(Me.MtFKiZ, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                        Call StoreBasicFileSecurity(Me.mstrPermissionTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", Str & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
                     End If
 
@@ -588,7 +588,7 @@ ContinueLabel:
                 End If
 
                 Call StoreFolderProperties(Me.MainTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", True)
-                Call StoreBasicFileSecurity(Me.MtFKiZ, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                Call StoreBasicFileSecurity(Me.mstrPermissionTable, SrNo, ErroDetails & " <" & ErrorString & "> ", HtmlErrDetail & " <" & ErrorString & "> ", _folderpath & " <" & ErrorString & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
 

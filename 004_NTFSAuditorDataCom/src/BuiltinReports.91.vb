@@ -114,7 +114,7 @@ Partial Public Class BuiltinReports
                                 End If
                             End If
                             StoreFolderProperties(MainTable, strServerName, strFullExceptionMessage & " <" & strErrDesc & "> ", strExceptionSourceName & " <" & strErrDesc & "> ", s1 & " <" & strErrDesc & "> ", "", "", "", True)
-                            StoreBasicFileSecurity(MtFKiZ, strServerName, strFullExceptionMessage & " <" & strErrDesc & "> ", strExceptionSourceName & " <" & strErrDesc & "> ", s1 & " <" & strErrDesc & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                            StoreBasicFileSecurity(mstrPermissionTable, strServerName, strFullExceptionMessage & " <" & strErrDesc & "> ", strExceptionSourceName & " <" & strErrDesc & "> ", s1 & " <" & strErrDesc & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
                         End If
                     End If
 NextRecord:
@@ -151,7 +151,7 @@ NextRecord:
                 End If
 
                 StoreFolderProperties(MainTable, strServerName, strFullExceptionMessage & " <" & strErrorDescription & "> ", strExceptionSourceName & " <" & strErrorDescription & "> ", strFolderPath & " <" & strErrorDescription & "> ", "", "", "", True)
-                StoreBasicFileSecurity(MtFKiZ, strServerName, strFullExceptionMessage & " <" & strErrorDescription & "> ", strExceptionSourceName & " <" & strErrorDescription & "> ", strFolderPath & " <" & strErrorDescription & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                StoreBasicFileSecurity(mstrPermissionTable, strServerName, strFullExceptionMessage & " <" & strErrorDescription & "> ", strExceptionSourceName & " <" & strErrorDescription & "> ", strFolderPath & " <" & strErrorDescription & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
             End If
         End Try
     End Function
@@ -163,7 +163,7 @@ NextRecord:
         Dim strServerName As String = String.Empty
         Try
             MainTable = strShare
-            MtFKiZ = strDatabaseConnectionString
+            mstrPermissionTable = strDatabaseConnectionString
             DatabaseName = "NTFSSABR.ark"
             gf = New Generic.Dictionary(Of String, DomainDCInfo)()
             ' The folder, mode, level and domain arrays are read in parallel by the same
@@ -278,10 +278,10 @@ NextRecord:
             ' item sent after this point is declined.
             Await FileWaitAsync()
             If IncludeMember Then
-                GetListedMemberInformation(MtFKiZ)
+                GetListedMemberInformation(mstrPermissionTable)
             End If
             If IncludeMembership Then
-                GetListedMemberShipInformation(MtFKiZ)
+                GetListedMemberShipInformation(mstrPermissionTable)
             End If
         Catch ex As Exception
             If Err.Number = 5 Then

@@ -156,9 +156,9 @@ NextFolder:
 
 
                 ' Each of the three text columns gets the message appended, as in "C:\Data <Access
-                ' is denied.> ". The row is written to both MainTable and MtFKiZ.
+                ' is denied.> ". The row is written to both MainTable and mstrPermissionTable.
                 StoreFileProperties(MainTable, Reportname, ErrorFolder + " " + "<" + Exception + "> ", ErrorProperty + " " + "<" + Exception + "> ", "", ErrorFile + " " + "<" + Exception + "> ", "", True)
-                StoreBasicFileSecurity(MtFKiZ, Reportname, ErrorFolder + " " + "<" + Exception + "> ", ErrorProperty + " " + "<" + Exception + "> ", ErrorFile + " " + "<" + Exception + "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                StoreBasicFileSecurity(mstrPermissionTable, Reportname, ErrorFolder + " " + "<" + Exception + "> ", ErrorProperty + " " + "<" + Exception + "> ", ErrorFile + " " + "<" + Exception + "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
         End Try
@@ -295,7 +295,7 @@ NextFolder:
                 End If
 
                 StoreFileProperties(MainTable, ReportName, ErrorFolder + " " + "<" + Exception + "> ", ErrorProperty + " " + "<" + Exception + "> ", "", ErrorFile + " " + "<" + Exception + "> ", "", True)
-                StoreBasicFileSecurity(MtFKiZ, ReportName, ErrorFolder + " " + "<" + Exception + "> ", ErrorProperty + " " + "<" + Exception + "> ", ErrorFile + " " + "<" + Exception + "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                StoreBasicFileSecurity(mstrPermissionTable, ReportName, ErrorFolder + " " + "<" + Exception + "> ", ErrorProperty + " " + "<" + Exception + "> ", ErrorFile + " " + "<" + Exception + "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
         End Try
@@ -422,7 +422,7 @@ NextFolder:
                 End If
 
                 StoreFileProperties(MainTable, ReportName, ErrorFolder + " " + "<" + Exception + "> ", ErrorProperty + " " + "<" + Exception + "> ", "", ErrorFile + " " + "<" + Exception + "> ", "", True)
-                StoreBasicFileSecurity(MtFKiZ, ReportName, ErrorFolder + " " + "<" + Exception + "> ", ErrorProperty + " " + "<" + Exception + "> ", ErrorFile + " " + "<" + Exception + "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                StoreBasicFileSecurity(mstrPermissionTable, ReportName, ErrorFolder + " " + "<" + Exception + "> ", ErrorProperty + " " + "<" + Exception + "> ", ErrorFile + " " + "<" + Exception + "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
         End Try

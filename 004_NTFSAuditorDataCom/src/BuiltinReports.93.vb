@@ -155,7 +155,7 @@ Partial Public Class BuiltinReports
                 ' The same error row goes into both the main table and the duplicates table, so
                 ' the failed folder appears in each.
                 Call Me.StoreFileProperties(MainTable, targetcomputer, tpath1 + " <" & errorDescription & "> ", txpath + " <" & errorDescription & "> ", "", nc + " <" & errorDescription & "> ", "", True)
-                Call Me.StoreBasicFileSecurity(MtFKiZ, targetcomputer, tpath1 + " <" & errorDescription & "> ", txpath + " <" & errorDescription & "> ", nc + " <" & errorDescription & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                Call Me.StoreBasicFileSecurity(mstrPermissionTable, targetcomputer, tpath1 + " <" & errorDescription & "> ", txpath + " <" & errorDescription & "> ", nc + " <" & errorDescription & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
 
@@ -284,7 +284,7 @@ Partial Public Class BuiltinReports
                 End If
 
                 Call Me.StoreFileProperties(MainTable, targetcomputer, tpath1 + " <" & errorDescription & "> ", txpath + " <" & errorDescription & "> ", "", nc + " <" & errorDescription & "> ", "", True)
-                Call Me.StoreBasicFileSecurity(MtFKiZ, targetcomputer, tpath1 + " <" & errorDescription & "> ", txpath + " <" & errorDescription & "> ", nc + " <" & errorDescription & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                Call Me.StoreBasicFileSecurity(mstrPermissionTable, targetcomputer, tpath1 + " <" & errorDescription & "> ", txpath + " <" & errorDescription & "> ", nc + " <" & errorDescription & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
 
@@ -419,7 +419,7 @@ Partial Public Class BuiltinReports
                 End If
 
                 Call Me.StoreFileProperties(MainTable, targetcomputer, tpath1 + " <" & errorDescription & "> ", txpath + " <" & errorDescription & "> ", "", nc + " <" & errorDescription & "> ", "", True)
-                Call Me.StoreBasicFileSecurity(MtFKiZ, targetcomputer, tpath1 + " <" & errorDescription & "> ", txpath + " <" & errorDescription & "> ", nc + " <" & errorDescription & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                Call Me.StoreBasicFileSecurity(mstrPermissionTable, targetcomputer, tpath1 + " <" & errorDescription & "> ", txpath + " <" & errorDescription & "> ", nc + " <" & errorDescription & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
 

@@ -326,7 +326,7 @@ Partial Public Class BuiltinReports
     ''' strTable (the report's permission table when none is given).
     ''' </summary>
     Private Sub OJLnm(ByVal strPath As String, ByVal blnDomain As Boolean, ByVal strIdentity As String, ByVal strAccessType As String, ByVal strAccount As String, ByVal strSid As String, ByVal strOwner As String, ByVal strPermission As String, ByVal strInherited As String, ByVal objSid As Object, ByVal objInheritedFrom As Object, Optional ByVal strTable As String = "", Optional ByVal strMembers As String = "", Optional ByVal strMemberType As String = "", Optional ByVal lBatchno As Long = 0)
-        StoreFolderSecurity(IIf(String.IsNullOrEmpty(strTable), MtFKiZ, strTable), AssignedServerName, GetShareFolderNameFromUNCPath(strShareUNCPath), System.IO.Path.GetFileName(strPath), strPath, strAccount, strPermission, strAccessType, strInherited, strMembers, strMemberType, "", "", False)
+        StoreFolderSecurity(IIf(String.IsNullOrEmpty(strTable), mstrPermissionTable, strTable), AssignedServerName, GetShareFolderNameFromUNCPath(strShareUNCPath), System.IO.Path.GetFileName(strPath), strPath, strAccount, strPermission, strAccessType, strInherited, strMembers, strMemberType, "", "", False)
     End Sub
 
     ''' <summary>The owner of a folder's security descriptor as an account name (its SID when it cannot be resolved).</summary>
@@ -421,7 +421,7 @@ Partial Public Class BuiltinReports
 
     ''' <summary>Writes the member-server membership row of strAccount: the member path, its class and name.</summary>
     Private Function StoreBasicFolderSecurityToDB(ByVal strServerName As String, ByVal strAccountName As String, ByVal strMemberPath As String, ByVal strMemberClass As String, ByVal strMemberName As String) As Boolean
-        Return StoreFolderSecurity(MtFKiZ, strServerName, String.Empty, String.Empty, String.Empty, strAccountName, String.Empty, strMemberClass, String.Empty, strMemberPath, strMemberClass, strMemberName, String.Empty, False)
+        Return StoreFolderSecurity(mstrPermissionTable, strServerName, String.Empty, String.Empty, String.Empty, strAccountName, String.Empty, strMemberClass, String.Empty, strMemberPath, strMemberClass, strMemberName, String.Empty, False)
     End Function
 
     ''' <summary>
@@ -683,7 +683,7 @@ Partial Public Class BuiltinReports
         TranslateAccountSid(CType(objRule.IdentityReference, System.Security.Principal.SecurityIdentifier), strComputer, strAccount, strAccountType)
         Dim strRights As String = InterpretAccessMaskBasicRights(objRule.FileSystemRights, blnSpecial, strSpecial)
         If blnSpecial Then strRights = Replace(strSpecial, PERM_SEPERATOR, " " & vbCrLf)
-        StoreEffectiveDACSecurity(MtFKiZ, strComputer, strShareName, strFolderName, strFolderPath, String.Empty, strAccount, strRights, objRule.AccessControlType.ToString(), False, strAccountType)
+        StoreEffectiveDACSecurity(mstrPermissionTable, strComputer, strShareName, strFolderName, strFolderPath, String.Empty, strAccount, strRights, objRule.AccessControlType.ToString(), False, strAccountType)
     End Sub
 
     ''' <summary>The Access effective-permission row with the account's status text as its account type.</summary>
@@ -836,7 +836,7 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "EnumerateAllAppliesToUserPermission")
         End Try
-        WriteReportData(MtFKiZ, strServerName, System.IO.Path.GetFileName(GetShareFolderNameFromUNCPath(strShareUNCPath)), System.IO.Path.GetFileName(strObjectPath), strObjectPath, strAccountName, Replace(strEffective, PERM_SEPERATOR, " " & vbCrLf), strInheritedFrom, String.Empty, strObjectType, strAccessLevel, strAccountKey, String.Empty, String.Empty, String.Empty, String.Empty, False, String.Empty)
+        WriteReportData(mstrPermissionTable, strServerName, System.IO.Path.GetFileName(GetShareFolderNameFromUNCPath(strShareUNCPath)), System.IO.Path.GetFileName(strObjectPath), strObjectPath, strAccountName, Replace(strEffective, PERM_SEPERATOR, " " & vbCrLf), strInheritedFrom, String.Empty, strObjectType, strAccessLevel, strAccountKey, String.Empty, String.Empty, String.Empty, String.Empty, False, String.Empty)
     End Sub
 
     ''' <summary>The rows of the accounts in dicAccounts (local or well-known) that hold permissions of their own.</summary>
@@ -996,7 +996,7 @@ Partial Public Class BuiltinReports
 
     ''' <summary>One audit entry row of an item: the account, what is audited and whether it is inherited.</summary>
     Private Function InsertAuditEntry(ByVal strAccountName As String, ByVal strShareName As String, ByVal strItemName As String, ByVal strItemPath As String, ByVal strServerName As String, ByVal strAuditAccess As String, ByVal strAuditType As String, ByVal strApplyTo As String, ByVal strIsInherited As String, ByVal strItemType As String) As Boolean
-        Return WriteReportData(MtFKiZ, strServerName, strShareName, strItemName, strItemPath, strAccountName, strAuditAccess, strIsInherited, strApplyTo, strItemType, strAuditType, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, False, String.Empty)
+        Return WriteReportData(mstrPermissionTable, strServerName, strShareName, strItemName, strItemPath, strAccountName, strAuditAccess, strIsInherited, strApplyTo, strItemType, strAuditType, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, False, String.Empty)
     End Function
 
     ''' <summary>The audit entries (SACL) of a file or folder, one row each.</summary>
@@ -1069,7 +1069,7 @@ Partial Public Class BuiltinReports
         Dim Conn As OleDbConnection = Nothing
         Try
             If mFunctions.OpenOLEDBConnection(Conn, CurrentPath(DatabaseName)) Then
-                Using MDBcmd As New OleDbCommand("UPDATE " & MtFKiZ & " SET [Members] = ? WHERE [Members] IS NULL OR [Members] = ''", Conn)
+                Using MDBcmd As New OleDbCommand("UPDATE " & mstrPermissionTable & " SET [Members] = ? WHERE [Members] IS NULL OR [Members] = ''", Conn)
                     AddTextParameters(MDBcmd, strMemberSids)
                     MDBcmd.ExecuteNonQuery()
                 End Using
@@ -1270,7 +1270,7 @@ Partial Public Class BuiltinReports
                 Dim strStatus As String = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(objRule.IdentityReference.Value, "", "", False, strDomainName, strDomainController).GetAccountStatus(False, 0)
                 If strStatus.Contains("Disabled") OrElse strStatus.Contains("Expired") Then
                     GetObjectNameToWhichACLApplies(objRule, strApplyTo)
-                    StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, strServerName, strShareFolder, strServerPath, strFolderPath, strAccount, InterpretAccessMask(objRule.FileSystemRights), IIf(objRule.IsInherited, YES, NO), strApplyTo, strAccountType & " (" & strStatus & ")", objRule.AccessControlType.ToString(), String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, False, String.Empty)
+                    StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, strServerName, strShareFolder, strServerPath, strFolderPath, strAccount, InterpretAccessMask(objRule.FileSystemRights), IIf(objRule.IsInherited, YES, NO), strApplyTo, strAccountType & " (" & strStatus & ")", objRule.AccessControlType.ToString(), String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, False, String.Empty)
                 End If
             Next
         Catch ex As Exception
@@ -1290,7 +1290,7 @@ Partial Public Class BuiltinReports
     ''' </summary>
     Private Sub ForEachReportShare(ByVal varShareFoldersList As Object(), ByVal varEnumShareFolderslevel As Object(), ByVal varSubFolderlevelList As Object(), ByVal strTableName1 As String, ByVal strTableName2 As String, ByVal varShareDomainList As Object(), ByVal objCollect As Action(Of String, String, Boolean, String))
         MainTable = strTableName1
-        MtFKiZ = strTableName2
+        mstrPermissionTable = strTableName2
         For intIndex As Integer = 0 To varShareFoldersList.GetUpperBound(0) - 1
             If mblnReportProcessingCancelled Then Exit For
             strShareUNCPath = CStr(varShareFoldersList(intIndex))
@@ -1450,7 +1450,7 @@ Partial Public Class BuiltinReports
             Catch ex As Exception
                 WriteToLog(Err.Number, ex.Message, "Built-in Reports", "oe")
             End Try
-            StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, strServerName, strShareName, strFolderPath, strPath, strAccount, Replace(strEffective, PERM_SEPERATOR, " " & vbCrLf), String.Empty, String.Empty, strAccountType, ALLOW_ONLY, String.Join(vbCrLf, lstVia), String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, False, String.Empty)
+            StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, strServerName, strShareName, strFolderPath, strPath, strAccount, Replace(strEffective, PERM_SEPERATOR, " " & vbCrLf), String.Empty, String.Empty, strAccountType, ALLOW_ONLY, String.Join(vbCrLf, lstVia), String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, False, String.Empty)
         Next
     End Sub
 
@@ -1519,7 +1519,7 @@ Partial Public Class BuiltinReports
     Private Sub getAclEFFPermForVulnerability(ByVal dicPermissions As Dictionary(Of String, String), ByVal strObjectName As String, ByVal strAccountSid As String, ByVal strAccountName As String, ByVal strInheritedFrom As String, ByVal strApplyTo As String, ByVal strSources As String, ByVal dicSelectedAcl As Dictionary(Of String, String), ByVal strMainFolder As String)
         Dim strEffective As String = GetEffectivePermissionOfAccount(dicPermissions, strAccountSid)
         If String.IsNullOrEmpty(strEffective) Then Exit Sub
-        StoreACEDetailsForSecurityVulnerabilities(MtFKiZ, AssignedServerName, System.IO.Path.GetFileName(GetShareFolderNameFromUNCPath(strShareUNCPath)), strMainFolder, strObjectName, strAccountName, Replace(strEffective, PERM_SEPERATOR, " " & vbCrLf), strInheritedFrom, strApplyTo, String.Empty, ALLOW_ONLY, strSources, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, False, String.Empty)
+        StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, AssignedServerName, System.IO.Path.GetFileName(GetShareFolderNameFromUNCPath(strShareUNCPath)), strMainFolder, strObjectName, strAccountName, Replace(strEffective, PERM_SEPERATOR, " " & vbCrLf), strInheritedFrom, strApplyTo, String.Empty, ALLOW_ONLY, strSources, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, False, String.Empty)
     End Sub
 
     ''' <summary>The Everyone vulnerability rows of the accounts in dicAccounts (inherited or denied ones).</summary>

@@ -129,7 +129,7 @@ NextDirectory:
                 ' The error text is appended as " <message> " to each value, so the main table and
                 ' the error records both show the cause in every column.
                 StoreFileProperties(MainTable, sourceName, RES & " <" & errDescofVista & "> ", ProcName & " <" & errDescofVista & "> ", "", SID & " <" & errDescofVista & "> ", "", True)
-                StoreBasicFileSecurity(MtFKiZ, sourceName, RES & " <" & errDescofVista & "> ", ProcName & " <" & errDescofVista & "> ", SID & " <" & errDescofVista & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                StoreBasicFileSecurity(mstrPermissionTable, sourceName, RES & " <" & errDescofVista & "> ", ProcName & " <" & errDescofVista & "> ", SID & " <" & errDescofVista & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
 
@@ -250,7 +250,7 @@ NextDirectory:
                 End If
 
                 StoreFileProperties(MainTable, sourceName, RES & " <" & errDescofVista & "> ", ProcName & " <" & errDescofVista & "> ", "", SID & " <" & errDescofVista & "> ", "", True)
-                StoreBasicFileSecurity(MtFKiZ, sourceName, RES & " <" & errDescofVista & "> ", ProcName & " <" & errDescofVista & "> ", SID & " <" & errDescofVista & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                StoreBasicFileSecurity(mstrPermissionTable, sourceName, RES & " <" & errDescofVista & "> ", ProcName & " <" & errDescofVista & "> ", SID & " <" & errDescofVista & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
 
@@ -359,7 +359,7 @@ NextDirectory:
                 End If
 
                 StoreFileProperties(MainTable, sourceName, RES & " <" & errDescofVista & "> ", ProcName & " <" & errDescofVista & "> ", "", SID & " <" & errDescofVista & "> ", "", True)
-                StoreBasicFileSecurity(MtFKiZ, sourceName, RES & " <" & errDescofVista & "> ", ProcName & " <" & errDescofVista & "> ", SID & " <" & errDescofVista & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
+                StoreBasicFileSecurity(mstrPermissionTable, sourceName, RES & " <" & errDescofVista & "> ", ProcName & " <" & errDescofVista & "> ", SID & " <" & errDescofVista & "> ", "", "", "", "", "", "", "", "", "", "", "", True, "")
 
             End If
 
