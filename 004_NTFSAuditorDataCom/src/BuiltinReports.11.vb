@@ -7,7 +7,7 @@ Partial Public Class BuiltinReports
     ''' Non-blank text in this box is the cancel signal checked throughout the walk: the
     ''' PermissionReportCancel box the caller hands over.
     ''' </summary>
-    Private ReadOnly Property Tboj4Z As System.Windows.Forms.TextBox
+    Private ReadOnly Property CancelTextBox As System.Windows.Forms.TextBox
         Get
             Return mtxtPermissionReportCancel
         End Get
@@ -38,10 +38,10 @@ Partial Public Class BuiltinReports
         ' Nothing checks below then skip that part instead of stopping the walk.
         On Error Resume Next
 
-        ' Any non-blank text in Tboj4Z means the user cancelled. The flag is set so that callers
+        ' Any non-blank text in CancelTextBox means the user cancelled. The flag is set so that callers
         ' and the loops below also stop reporting.
-        If String.IsNullOrEmpty(Tboj4Z.Text.Trim()) = False Then
-            fsTfN = True
+        If String.IsNullOrEmpty(CancelTextBox.Text.Trim()) = False Then
+            mblnStopRequested = True
             Exit Sub    'Report Generation Terminated
         End If
 
@@ -55,7 +55,7 @@ Partial Public Class BuiltinReports
                 Dim c1 As String = String.Empty
                 Dim c2 As String = String.Empty
                 Dim c3 As String = String.Empty
-                Call GetErrorDetailsForSaving(False, ep, (targetDirectory), c1, c2, c3)
+                Call GetErrorDetailsForSaving(False, mstrRootFolder, (targetDirectory), c1, c2, c3)
                 ' The failing folder is written to both tables with the error text appended. For
                 ' example, "D:\Share" becomes "D:\Share <Access is denied> ". TYPE_FILE marks this
                 ' as a failure to list files; the subfolder failure below uses TYPE_FOLDER.
@@ -67,14 +67,14 @@ Partial Public Class BuiltinReports
             For Each objFile In fileEntries
 
                 ' Cancelling mid-loop does not leave the loop; the remaining files are just passed
-                ' over because fsTfN is now True.
-                If String.IsNullOrEmpty(Tboj4Z.Text.Trim()) = False Then
-                    fsTfN = True    'Report Generation Terminated
+                ' over because mblnStopRequested is now True.
+                If String.IsNullOrEmpty(CancelTextBox.Text.Trim()) = False Then
+                    mblnStopRequested = True    'Report Generation Terminated
                 End If
 
                 If (Not String.IsNullOrEmpty(objFile)) Then
-                    If fsTfN = False Then
-                        Call ShowDetailedProgressTrack(ep, objFile, "", False, False)
+                    If mblnStopRequested = False Then
+                        Call ShowDetailedProgressTrack(mstrRootFolder, objFile, "", False, False)
 
                         ' Audit reports go through ji with the domain name; search reports go
                         ' through kv, which takes no domain.
@@ -101,7 +101,7 @@ Partial Public Class BuiltinReports
                 Dim c1 As String = String.Empty
                 Dim c2 As String = String.Empty
                 Dim c3 As String = String.Empty
-                Call GetErrorDetailsForSaving(False, ep, (targetDirectory), c1, c2, c3)
+                Call GetErrorDetailsForSaving(False, mstrRootFolder, (targetDirectory), c1, c2, c3)
                 StoreFileProperties(MainTable, StrServerName, c1 & (" <" & strError3 & "> "), c3 & (" <" & strError3 & "> "), TYPE_FOLDER, targetDirectory & (" <" & strError3 & "> "), "", True)
                 StoreFolderSecurity(mstrPermissionTable, StrServerName, c1 & (" <" & strError3 & "> "), c3 & (" <" & strError3 & "> "), targetDirectory & (" <" & strError3 & "> "), "", "", "", "", "", "", "", "", True, "")
             End If
@@ -109,9 +109,9 @@ Partial Public Class BuiltinReports
         If subdirectoryEntries IsNot Nothing Then
 
             For Each subdirectory In subdirectoryEntries
-                If Tboj4Z IsNot Nothing Then
-                    If Tboj4Z.Text <> "" Then
-                        fsTfN = True 'Report Generation Terminated
+                If CancelTextBox IsNot Nothing Then
+                    If CancelTextBox.Text <> "" Then
+                        mblnStopRequested = True 'Report Generation Terminated
                     End If
                 End If
 
@@ -150,8 +150,8 @@ Partial Public Class BuiltinReports
                     End If
 
 
-                    If fsTfN = False Then
-                        Call ShowDetailedProgressTrack(ep, subdirectory, "", False, False)
+                    If mblnStopRequested = False Then
+                        Call ShowDetailedProgressTrack(mstrRootFolder, subdirectory, "", False, False)
 
                         If IsSearchReport = False Then
                             Call GetFileObjectPermission(StrServerName, subdirectory, lbhidesamperm, StrDomainName)
@@ -165,20 +165,20 @@ Partial Public Class BuiltinReports
                         Else
                             ' Exit Sub here ends the walk of the remaining subfolders at this
                             ' level, not just this branch.
-                            If String.IsNullOrEmpty(Tboj4Z.Text.Trim()) = False Then
-                                fsTfN = True
+                            If String.IsNullOrEmpty(CancelTextBox.Text.Trim()) = False Then
+                                mblnStopRequested = True
                                 Exit Sub    'Report Generation Terminated
                             End If
                             subtf = System.IO.Directory.GetFiles(subdirectory)
                             If subtf IsNot Nothing Then
                                 For Each subentry In subtf
 
-                                    If String.IsNullOrEmpty(Tboj4Z.Text.Trim()) = False Then
-                                        fsTfN = True
+                                    If String.IsNullOrEmpty(CancelTextBox.Text.Trim()) = False Then
+                                        mblnStopRequested = True
                                     End If
                                     If (Not String.IsNullOrEmpty(subentry)) Then
-                                        If fsTfN = False Then
-                                            Call ShowDetailedProgressTrack(ep, subentry, "", False, False)
+                                        If mblnStopRequested = False Then
+                                            Call ShowDetailedProgressTrack(mstrRootFolder, subentry, "", False, False)
 
                                             If IsSearchReport = False Then
                                                 Call GetFileObjectPermission(StrServerName, subentry, lbhidesamperm, StrDomainName)

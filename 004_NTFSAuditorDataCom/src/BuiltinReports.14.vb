@@ -433,7 +433,7 @@ Partial Public Class BuiltinReports
             ' The group path is appended to strtraversedpath before the lookup, so it is recorded
             ' even when the membership check fails.
             strtraversedpath = strtraversedpath & GroupMemberspath
-            If fsTfN = False Then
+            If mblnStopRequested = False Then
                 If IsGuestAccount(containter) = False Then
                     ' On the domain controller every lookup goes to domain groups. On other
                     ' servers local groups are queried through GetMembershipForLocalGroups, and

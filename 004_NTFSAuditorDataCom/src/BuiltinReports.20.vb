@@ -162,9 +162,9 @@ Partial Public Class BuiltinReports
                 WriteToLog(0, "Looping detected in path:" & Space(1) & strGroupPath & Space(1) & "while traversing group membership for" & Space(1) & strUserName, "Built-in Reports", "FilterOnlyGroupsFromGivenGroup")
                 Return bln_Result
             End If
-            ' When fsTfN is set no search runs and the function returns False, though the root
+            ' When mblnStopRequested is set no search runs and the function returns False, though the root
             ' has already been recorded as visited.
-            If Not (fsTfN) Then
+            If Not (mblnStopRequested) Then
                 'Bind to active directory
                 If mblnHasRights Then
                     userDirectoryEntry = New DirectoryServices.DirectoryEntry(strRoot)

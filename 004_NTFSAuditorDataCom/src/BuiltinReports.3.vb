@@ -13,8 +13,8 @@ Partial Public Class BuiltinReports
     ''' </summary>
     Private mstrDomainUserName As String
     Private mstrDomainPassword As String
-    Private fsTfN As Boolean
-    Private ep As String
+    Private mblnStopRequested As Boolean
+    Private mstrRootFolder As String
     Private mobjDomainConnectionManager As ConnectionManager
     Private mstrVulnerabilityMainTable As String
     Private mstrPermissionTable As String
@@ -41,8 +41,8 @@ Partial Public Class BuiltinReports
 
 
             For i As Integer = 0 To varShareFoldersList.GetUpperBound(0) - 1
-                ' Once fsTfN is True, the remaining folders are skipped.
-                If fsTfN = False Then
+                ' Once mblnStopRequested is True, the remaining folders are skipped.
+                If mblnStopRequested = False Then
                     ' The Include flags and Subfolderlevel are set on Me before
                     ' ListSubDACPermissons runs, because that method reads them to choose how
                     ' subfolders are picked.
@@ -91,7 +91,7 @@ Partial Public Class BuiltinReports
 
             Dim strlevel() As String
             Dim objConnectInfo As Object
-            ep = strTopFolder
+            mstrRootFolder = strTopFolder
             strShareUNCPath = strTopFolder
             Call ShowDetailedProgressTrack("", "", "Finding domain controller. Please wait", False, False)
             ' When XstrDomainName is empty, AssignedDomainName, AssignedDomainController and the
@@ -171,46 +171,46 @@ Partial Public Class BuiltinReports
 
 
             End If
-            Call ShowDetailedProgressTrack(ep, ep, "", False, False)
+            Call ShowDetailedProgressTrack(mstrRootFolder, mstrRootFolder, "", False, False)
             ' The top folder is always recorded first, whichever subfolder mode applies.
-            GetACLofDACFolder(objComputer, ep, blnIdenticalStatus, AssignedDomainName)
+            GetACLofDACFolder(objComputer, mstrRootFolder, blnIdenticalStatus, AssignedDomainName)
             ' Only one mode runs, checked in this order: Upto, Onlyon, After, Leaf. If
             ' blnListLevel is False, the level is 0 and IncludeLeaf is False, only the top folder
             ' is recorded.
             If blnListLevel = True And lngSubFolderLevel = 0 And Me.IncludeLeaf = False Then
-                Call ProcessDirectory(blnListLevel, ep, objComputer, blnIdenticalStatus, XstrDomainName)
+                Call ProcessDirectory(blnListLevel, mstrRootFolder, objComputer, blnIdenticalStatus, XstrDomainName)
             ElseIf lngSubFolderLevel <> 0 Or Me.IncludeLeaf = True Then
                 If Me.IncludeUpto = True Then
                     TraverseSubFolders(strTopFolder, lngSubFolderLevel, strSubFolders)
                     For Each strSubFolder As String In strSubFolders
-                        Call ShowDetailedProgressTrack(ep, strSubFolder, "", False, False)
+                        Call ShowDetailedProgressTrack(mstrRootFolder, strSubFolder, "", False, False)
                         ' The top folder was already recorded above. Skipping it here keeps it
                         ' from being written twice.
-                        If Not String.Equals(strSubFolder, ep) Then
+                        If Not String.Equals(strSubFolder, mstrRootFolder) Then
                             GetACLofDACFolder(objComputer, strSubFolder, blnIdenticalStatus, XstrDomainName)
                         End If
                     Next strSubFolder
                 ElseIf Me.IncludeOnlyon = True Then
                     TraverseSubFoldersOnlyOn(strTopFolder, 0, strSubFolders)
                     For Each strSubFolder As String In strSubFolders
-                        Call ShowDetailedProgressTrack(ep, strSubFolder, "", False, False)
-                        If Not String.Equals(strSubFolder, ep) Then
+                        Call ShowDetailedProgressTrack(mstrRootFolder, strSubFolder, "", False, False)
+                        If Not String.Equals(strSubFolder, mstrRootFolder) Then
                             GetACLofDACFolder(objComputer, strSubFolder, blnIdenticalStatus, XstrDomainName)
                         End If
                     Next strSubFolder
                 ElseIf Me.IncludeAfter = True Then
                     TraverseSubFoldersAfter(strTopFolder, 0, strSubFolders)
                     For Each strSubFolder As String In strSubFolders
-                        Call ShowDetailedProgressTrack(ep, strSubFolder, "", False, False)
-                        If Not String.Equals(strSubFolder, ep) Then
+                        Call ShowDetailedProgressTrack(mstrRootFolder, strSubFolder, "", False, False)
+                        If Not String.Equals(strSubFolder, mstrRootFolder) Then
                             GetACLofDACFolder(objComputer, strSubFolder, blnIdenticalStatus, XstrDomainName)
                         End If
                     Next strSubFolder
                 ElseIf Me.IncludeLeaf = True Then
                     TraverseSubFoldersOnLeaf(strTopFolder, strSubFolders)
                     For Each strSubFolder As String In strSubFolders
-                        Call ShowDetailedProgressTrack(ep, strSubFolder, "", False, False)
-                        If Not String.Equals(strSubFolder, ep) Then
+                        Call ShowDetailedProgressTrack(mstrRootFolder, strSubFolder, "", False, False)
+                        If Not String.Equals(strSubFolder, mstrRootFolder) Then
                             GetACLofDACFolder(objComputer, strSubFolder, blnIdenticalStatus, XstrDomainName)
                         End If
                     Next strSubFolder
@@ -252,8 +252,8 @@ Partial Public Class BuiltinReports
 
             Dim strlevel() As String
             Dim objConnectInfo As Object
-            ep = strTopFolder
-            Call ShowDetailedProgressTrack(ep, ep, "Finding domain controller.Please wait", False, False)
+            mstrRootFolder = strTopFolder
+            Call ShowDetailedProgressTrack(mstrRootFolder, mstrRootFolder, "Finding domain controller.Please wait", False, False)
             ' Same domain controller lookup and credential reset as in ListSubDACPermissons, with
             ' the same carry-over of earlier values when XstrDomainName is empty.
             If Not String.IsNullOrEmpty(XstrDomainName) Then
@@ -312,18 +312,18 @@ Partial Public Class BuiltinReports
             Else
                 mblnHasRights = HasRights("")
             End If
-            Call ShowDetailedProgressTrack(ep, ep, "", False, False)
-            GetACLofDACFolder(objComputer, ep, blnIdenticalStatus, AssignedDomainName)
+            Call ShowDetailedProgressTrack(mstrRootFolder, mstrRootFolder, "", False, False)
+            GetACLofDACFolder(objComputer, mstrRootFolder, blnIdenticalStatus, AssignedDomainName)
             ' IncludeLeaf is not considered here. With blnListLevel False and a level of 0, only
             ' the top folder is recorded.
             If blnListLevel = True And lngSubFolderLevel = 0 Then
-                Call ProcessDirectory(blnListLevel, ep, objComputer, blnIdenticalStatus, XstrDomainName)
+                Call ProcessDirectory(blnListLevel, mstrRootFolder, objComputer, blnIdenticalStatus, XstrDomainName)
             ElseIf lngSubFolderLevel <> 0 Then
                 TraverseSubFolders(strTopFolder, lngSubFolderLevel, strSubFolders)
                 For Each strSubFolder As String In strSubFolders
-                    Call ShowDetailedProgressTrack(ep, strSubFolder, "", False, False)
+                    Call ShowDetailedProgressTrack(mstrRootFolder, strSubFolder, "", False, False)
                     ' Skips the top folder, which was recorded just above.
-                    If Not String.Equals(strSubFolder, ep) Then
+                    If Not String.Equals(strSubFolder, mstrRootFolder) Then
                         GetACLofDACFolder(objComputer, strSubFolder, blnIdenticalStatus, XstrDomainName)
                     End If
                 Next strSubFolder

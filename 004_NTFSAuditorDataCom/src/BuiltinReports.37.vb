@@ -53,9 +53,9 @@ Partial Public Class BuiltinReports
             ' VarShareFolderList and every array passed alongside it are read at the same
             ' IntCount, so each must have at least as many entries as VarShareFolderList.
             For IntCount = 0 To VarShareFolderList.GetUpperBound(0) - 1
-                ' Once fsTfN is set by a stop request during a sub-folder loop, the remaining
+                ' Once mblnStopRequested is set by a stop request during a sub-folder loop, the remaining
                 ' shares are skipped, and nothing in this class clears it again.
-                If fsTfN = False Then
+                If mblnStopRequested = False Then
                     StrServerName = GetServerNameFromUNCPath(VarShareFolderList(IntCount))
                     FindSubFolderPermissionsForCompareACLsExport(StrServerName, VarShareFolderList(IntCount), varApplyUptoShareFolderslevel(IntCount), varOnlyOnShareFolderslevel(IntCount), varAfterShareFolderslevel(IntCount), varLeafShareFolderslevel(IntCount), varSubFolderlevelList(IntCount), varShareDomainList(IntCount))
                 Else : Exit For
@@ -92,7 +92,7 @@ Partial Public Class BuiltinReports
             Dim objConnConnInfo As Object = Nothing
             Dim connectAsInfoObject As Object = Nothing
 
-            ep = strFolderName
+            mstrRootFolder = strFolderName
             baseuncpath = strFolderName
 
 
@@ -174,7 +174,7 @@ Partial Public Class BuiltinReports
             End If
 
 
-            ShowDetailedProgressTrack(ep, ep, "", False, False)
+            ShowDetailedProgressTrack(mstrRootFolder, mstrRootFolder, "", False, False)
 
 
             ' The share folder itself is always collected first, whichever depth option is chosen.
@@ -188,13 +188,13 @@ Partial Public Class BuiltinReports
                     ProcessFoldersUptoNLevels(strFolderName, 0, BaseList)
                     For Each subFolderName As String In BaseList
                         ' Checked before each sub folder, so a stop request leaves the rest of
-                        ' BaseList unprocessed and sets fsTfN to stop the outer share loop.
-                        If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) Then
-                            fsTfN = True
+                        ' BaseList unprocessed and sets mblnStopRequested to stop the outer share loop.
+                        If CancelTextBox IsNot Nothing AndAlso Not String.IsNullOrEmpty(CancelTextBox.Text.Trim) Then
+                            mblnStopRequested = True
                             Exit Sub
                         End If
 
-                        ShowDetailedProgressTrack(ep, Path.GetFileName(subFolderName), "", False, False)
+                        ShowDetailedProgressTrack(mstrRootFolder, Path.GetFileName(subFolderName), "", False, False)
                         ' Case-sensitive ordinal comparison. A path that differs from
                         ' strFolderName only in case would be collected twice, although
                         ' IsAlreadyFoldersUpdated also guards against duplicates.
@@ -210,11 +210,11 @@ Partial Public Class BuiltinReports
                 ElseIf IsOnlyOnShareFolderslevel = True Then
                     ProcessFoldersOnlyNLevels(strFolderName, 0, BaseList)
                     For Each subFolderName As String In BaseList
-                        If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) Then
-                            fsTfN = True
+                        If CancelTextBox IsNot Nothing AndAlso Not String.IsNullOrEmpty(CancelTextBox.Text.Trim) Then
+                            mblnStopRequested = True
                             Exit Sub
                         End If
-                        ShowDetailedProgressTrack(ep, Path.GetFileName(subFolderName), "", False, False)
+                        ShowDetailedProgressTrack(mstrRootFolder, Path.GetFileName(subFolderName), "", False, False)
                         If Not String.Equals(strFolderName, subFolderName) Then
                             fPwFHZ = subFolderName
                             strServerName = GetServerNameFromUNCPath(subFolderName)
@@ -226,12 +226,12 @@ Partial Public Class BuiltinReports
                 ElseIf IsAfterShareFolderslevel = True Then
                     ProcessFolderAfterNLevles(strFolderName, 0, BaseList)
                     For Each subFolderName As String In BaseList
-                        If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) Then
-                            fsTfN = True
+                        If CancelTextBox IsNot Nothing AndAlso Not String.IsNullOrEmpty(CancelTextBox.Text.Trim) Then
+                            mblnStopRequested = True
                             Exit Sub
                         End If
 
-                        ShowDetailedProgressTrack(ep, Path.GetFileName(subFolderName), "", False, False)
+                        ShowDetailedProgressTrack(mstrRootFolder, Path.GetFileName(subFolderName), "", False, False)
                         If Not String.Equals(strFolderName, subFolderName) Then
                             strServerName = GetServerNameFromUNCPath(subFolderName)
                             GetSubListedBaseFolderForCompareACLsExport(strServerName, subFolderName, strShareDomainname)
@@ -244,12 +244,12 @@ Partial Public Class BuiltinReports
 
                     ProcessFolderLeafNLevels(strFolderName, BaseList)
                     For Each subFolderName As String In BaseList
-                        If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) Then
-                            fsTfN = True
+                        If CancelTextBox IsNot Nothing AndAlso Not String.IsNullOrEmpty(CancelTextBox.Text.Trim) Then
+                            mblnStopRequested = True
                             Exit Sub
                         End If
 
-                        ShowDetailedProgressTrack(ep, Path.GetFileName(subFolderName), "", False, False)
+                        ShowDetailedProgressTrack(mstrRootFolder, Path.GetFileName(subFolderName), "", False, False)
                         If Not String.Equals(strFolderName, subFolderName) Then
                             strServerName = GetServerNameFromUNCPath(subFolderName)
 
@@ -379,13 +379,13 @@ Partial Public Class BuiltinReports
         Try
             Dim ArrOpenSubFolderName As String()
 
-            ' Whether strFolderName is the share root is decided against ep (the share), not against
+            ' Whether strFolderName is the share root is decided against mstrRootFolder (the share), not against
             ' any parameter.
-            strshareName = GetShareFolderNameFromUNCPath(ep)
+            strshareName = GetShareFolderNameFromUNCPath(mstrRootFolder)
             strshareName = System.IO.Path.GetFileName(strshareName)
 
-            If String.Equals(ep, strFolderName) Then
-                StrFolder = ep
+            If String.Equals(mstrRootFolder, strFolderName) Then
+                StrFolder = mstrRootFolder
                 StrPrevShareName = GetShareFolderNameFromUNCPath(strFolderName)
                 StrPrevShareName = System.IO.Path.GetFileName(StrPrevShareName)
             Else

@@ -35,7 +35,7 @@ Partial Public Class BuiltinReports
         Dim sp_Domain_Info As String()
         Dim btn_Ok_Value_Dest As Object
         Try
-            ep = str_DestPath
+            mstrRootFolder = str_DestPath
             ' The controller lookup below runs only when the domain differs from the one kept from
             ' the previous call. A matching name reuses AssignedDomainController.
             If Not String.IsNullOrEmpty(AssignedDomainName) AndAlso String.Equals(str_DestinationDomainName, AssignedDomainName, StringComparison.InvariantCultureIgnoreCase) Then
@@ -110,7 +110,7 @@ Partial Public Class BuiltinReports
             ' A header row with the path in both columns is written when the path equals either
             ' Uj1F8 or VaNfk. The read below happens either way.
             If (String.Equals(Uj1F8, str_DestPath, StringComparison.InvariantCultureIgnoreCase) Or String.Equals(VaNfk, str_DestPath, StringComparison.InvariantCultureIgnoreCase)) Then
-                ShowDetailedProgressTrack(ep, ep, "", False, False)
+                ShowDetailedProgressTrack(mstrRootFolder, mstrRootFolder, "", False, False)
             End If
             GetFolderObjectPermissionsForCompareACLs(str_RootPath, str_DestPath, str_DestinationDomainName)
         Catch ex As Exception
@@ -146,11 +146,11 @@ Partial Public Class BuiltinReports
                 ' ones give six pairs.
                 For Each path As String In arlist_Src
                     For Each dest_Path As String In arlist_Dest
-                        ' Any non-blank text in Tboj4Z ends the whole walk at once with fsTfN set.
+                        ' Any non-blank text in CancelTextBox ends the whole walk at once with mblnStopRequested set.
                         ' The check runs for each pair, and pairs already written stay in the
                         ' report.
-                        If Not Tboj4Z Is Nothing AndAlso (Not String.IsNullOrEmpty(Tboj4Z.Text.Trim())) Then
-                            fsTfN = True
+                        If Not CancelTextBox Is Nothing AndAlso (Not String.IsNullOrEmpty(CancelTextBox.Text.Trim())) Then
+                            mblnStopRequested = True
                             Return
                         Else
                             If String.Equals(System.IO.Path.GetFileName(path), System.IO.Path.GetFileName(dest_Path), StringComparison.InvariantCultureIgnoreCase) Then
@@ -182,8 +182,8 @@ Partial Public Class BuiltinReports
                 ProcessFoldersOnlyNLevels(str_DestPath, 0, arlist_Dest)
                 For Each path As String In arlist_Src
                     For Each dest_Path As String In arlist_Dest
-                        If Not Tboj4Z Is Nothing AndAlso (Not String.IsNullOrEmpty(Tboj4Z.Text.Trim())) Then
-                            fsTfN = True
+                        If Not CancelTextBox Is Nothing AndAlso (Not String.IsNullOrEmpty(CancelTextBox.Text.Trim())) Then
+                            mblnStopRequested = True
                             Return
                         Else
                             If String.Equals(System.IO.Path.GetFileName(path), System.IO.Path.GetFileName(dest_Path), StringComparison.InvariantCultureIgnoreCase) Then
@@ -210,8 +210,8 @@ Partial Public Class BuiltinReports
                 ProcessFolderAfterNLevles(str_DestPath, 0, arlist_Dest)
                 For Each path As String In arlist_Src
                     For Each dest_Path As String In arlist_Dest
-                        If Not Tboj4Z Is Nothing AndAlso (Not String.IsNullOrEmpty(Tboj4Z.Text.Trim())) Then
-                            fsTfN = True
+                        If Not CancelTextBox Is Nothing AndAlso (Not String.IsNullOrEmpty(CancelTextBox.Text.Trim())) Then
+                            mblnStopRequested = True
                             Return
                         Else
                             If String.Equals(System.IO.Path.GetFileName(path), System.IO.Path.GetFileName(dest_Path), StringComparison.InvariantCultureIgnoreCase) Then
@@ -238,8 +238,8 @@ Partial Public Class BuiltinReports
                 ProcessFolderLeafNLevels(str_DestPath, arlist_Dest)
                 For Each path As String In arlist_Src
                     For Each dest_Path As String In arlist_Dest
-                        If Not Tboj4Z Is Nothing AndAlso (Not String.IsNullOrEmpty(Tboj4Z.Text.Trim())) Then
-                            fsTfN = True
+                        If Not CancelTextBox Is Nothing AndAlso (Not String.IsNullOrEmpty(CancelTextBox.Text.Trim())) Then
+                            mblnStopRequested = True
                             Return
                         Else
                             If String.Equals(System.IO.Path.GetFileName(path), System.IO.Path.GetFileName(dest_Path), StringComparison.InvariantCultureIgnoreCase) Then

@@ -73,7 +73,7 @@ Partial Public Class BuiltinReports
         Dim strDomain As String = String.Empty
         Dim objParentEntry As DirectoryEntry = Nothing
         ' Only the last path segment of eq is shown in the progress text.
-        Me.ShowDetailedProgressTrack(ep, "Enumerating group members from " & strObjectName & " in " & Path.GetFileName(eq) & " folder", "", False, True)
+        Me.ShowDetailedProgressTrack(mstrRootFolder, "Enumerating group members from " & strObjectName & " in " & Path.GetFileName(eq) & " folder", "", False, True)
         strGroupName = strObjectName
         ' The Contains checks are case-sensitive, and Replace removes every occurrence. For
         ' example, "BUILTIN\Administrators" becomes "Administrators", and "SRV\Admins" on server
@@ -131,8 +131,8 @@ Partial Public Class BuiltinReports
             Else
                 Exit Function
             End If
-            ' While fsTfN is set, the call records nothing.
-            If Not fsTfN Then
+            ' While mblnStopRequested is set, the call records nothing.
+            If Not mblnStopRequested Then
 
                 ' Takes the text before the first backslash, e.g. "DOM\Admins" gives "DOM".
                 ' Without a backslash the length becomes -1, Mid throws, and the outer Catch logs
@@ -267,7 +267,7 @@ Partial Public Class BuiltinReports
             End If
 
 
-            If Not fsTfN Then
+            If Not mblnStopRequested Then
                 Dim objMachineEntry As DirectoryEntry = New DirectoryEntry(String.Format("WinNT://{0}", Me.AssignedServerName))
                 LocalMachineSid = Me.GetMachineSID(objMachineEntry)
                 objMachineEntry = Nothing
@@ -281,9 +281,9 @@ Partial Public Class BuiltinReports
                 For Each objMember As Object In CType(members, IEnumerable)
 
                     blnHasMembers = True
-                    ' Checked for every member, so the walk stops mid-group once fsTfN is set.
+                    ' Checked for every member, so the walk stops mid-group once mblnStopRequested is set.
                     ' Rows already written stay in ef and eg.
-                    If (fsTfN) Then
+                    If (mblnStopRequested) Then
                         Exit Function
                     End If
                     Try

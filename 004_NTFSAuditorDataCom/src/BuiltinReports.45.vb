@@ -532,9 +532,9 @@ Partial Public Class BuiltinReports
         ' before the loop. Errors inside the per-file calls are passed over the same way.
         On Error Resume Next
 
-        ' Non-empty text in Tboj4Z is the stop signal. fsTfN is set and nothing is processed.
-        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-            fsTfN = True
+        ' Non-empty text in CancelTextBox is the stop signal. mblnStopRequested is set and nothing is processed.
+        If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+            mblnStopRequested = True
             Return
         End If
 
@@ -550,19 +550,19 @@ Partial Public Class BuiltinReports
 
                 For Each fileName In fileEntries
 
-                    ' The stop signal is rechecked for every file. Once fsTfN is True the loop
+                    ' The stop signal is rechecked for every file. Once mblnStopRequested is True the loop
                     ' keeps iterating but skips all remaining files, and nothing here resets
                     ' it.
-                    If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-                        fsTfN = True
+                    If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+                        mblnStopRequested = True
                     End If
 
                     If Not String.IsNullOrEmpty(fileName) Then
 
-                        If fsTfN = False Then
-                            ' The file's basic row goes into table ep before its permission
+                        If mblnStopRequested = False Then
+                            ' The file's basic row goes into table mstrRootFolder before its permission
                             ' rows are stored.
-                            StoreBasicFileSecurity(ep, fileName, String.Empty, False, False)
+                            StoreBasicFileSecurity(mstrRootFolder, fileName, String.Empty, False, False)
                             GetFileObjectPermission(StrServerName, fileName, lbhidesamperm, strDomainname)
                         End If
                     End If

@@ -579,7 +579,7 @@ Partial Public Class BuiltinReports
         Try
             ' The folder shown is the last path handled by ProcessACE, not one passed to this
             ' method.
-            ShowDetailedProgressTrack(ep, "Enumerating group membership from " & strObjectName & " in " & Path.GetFileName(eq) & " folder", "", False, True)
+            ShowDetailedProgressTrack(mstrRootFolder, "Enumerating group membership from " & strObjectName & " in " & Path.GetFileName(eq) & " folder", "", False, True)
 
             If objType = mGlob.ObjectType.User Then
                 'To check whether the name is Local or Domain 

@@ -92,7 +92,7 @@ Partial Public Class BuiltinReports
             ' set, the session is not marked "N", or mblnHasRights is set. Otherwise only a code 5
             ' message is logged and an empty list is returned.
             If (mobjDomainConnectionManager IsNot Nothing) OrElse (IsInteractive <> "N") OrElse (mblnHasRights = True) Then
-                If fsTfN = False Then
+                If mblnStopRequested = False Then
                     strDomain = Mid(userpath, 1, InStr(userpath, "\") - 1)
                     'get domaincontroller
                     AssignedDomainController = GetDomainController(strDomain, objDomainContext, objDom, blnAssDC, exc, blnGetDMinfo, NetBiosName, objctx)
@@ -189,7 +189,7 @@ Partial Public Class BuiltinReports
         Dim objctx As Object = Nothing
         Try
             If (mobjDomainConnectionManager IsNot Nothing) OrElse (IsInteractive <> "N") OrElse (mblnHasRights = True) Then
-                If fsTfN = False Then
+                If mblnStopRequested = False Then
                     ' Same DOMAIN\name rule as for users. A path without a backslash ends in the
                     ' Catch with an empty list.
                     strDomain = Mid(strGrouppath, 1, InStr(strGrouppath, "\") - 1)
@@ -253,7 +253,7 @@ Partial Public Class BuiltinReports
         Dim rootSearcher As DirectorySearcher = Nothing
         Try
             If (lstVisited.Contains(strGroupPath) = False) Then lstVisited.Add(strGroupPath) Else WriteToLog(0, "Looping detected in path:" & Space(1) & strTraversedPath & Space(1) & "while traversing group membership for" & Space(1) & strMemberName, "Built-in Reports", "FilterOnlyGroupsFromGivenGroup") : Return blnLoop
-            If (fsTfN = False) Then
+            If (mblnStopRequested = False) Then
                 If mblnHasRights = True Then
                     rootDirectoryEntry = New DirectoryEntry(strGroupPath)
                 Else

@@ -40,7 +40,7 @@ Partial Public Class BuiltinReports
         Dim blnIsValidMatch As Boolean = False
         Try
             strServerName = ServerName
-            ShowDetailedProgressTrack(ep, strFullName, "", False, False)
+            ShowDetailedProgressTrack(mstrRootFolder, strFullName, "", False, False)
             ' The share column is taken from strShareUNCPath, not strShareName, and only its last
             ' path segment is kept.
             strShareOwner = GetShareFolderNameFromUNCPath(strShareUNCPath)
@@ -98,11 +98,11 @@ Partial Public Class BuiltinReports
                 strAccountType = "Well Known Sid"
                 id = ObjectType.WellKnownSid
             End If
-            ' If Tboj4Z holds non-blank text, fsTfN is set and the entry is left before anything
+            ' If CancelTextBox holds non-blank text, mblnStopRequested is set and the entry is left before anything
             ' is queued or reported.
-            If Not Tboj4Z Is Nothing Then
-                If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-                    fsTfN = True
+            If Not CancelTextBox Is Nothing Then
+                If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+                    mblnStopRequested = True
                     Return
                 End If
             End If
@@ -299,10 +299,10 @@ Partial Public Class BuiltinReports
         Dim CurrentGroup As String = String.Empty
 
         Try
-            ' If Tboj4Z holds non-blank text, fsTfN is set and the group is not read or expanded.
-            If Not Tboj4Z Is Nothing Then
-                If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-                    fsTfN = True
+            ' If CancelTextBox holds non-blank text, mblnStopRequested is set and the group is not read or expanded.
+            If Not CancelTextBox Is Nothing Then
+                If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+                    mblnStopRequested = True
                     Return
                 End If
             End If
@@ -322,7 +322,7 @@ Partial Public Class BuiltinReports
             End If
 
 
-            ShowDetailedProgressTrack(ep, CurrentGroup, String.Empty, True, False)
+            ShowDetailedProgressTrack(mstrRootFolder, CurrentGroup, String.Empty, True, False)
             ' Level 2 returns LOCALGROUP_MEMBERS_INFO_2 records. A maximum length of -1 asks for
             ' all entries in one buffer, so there is no resume loop. Only the bare group name is
             ' accepted here.

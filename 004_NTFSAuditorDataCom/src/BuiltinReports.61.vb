@@ -30,19 +30,19 @@ Partial Public Class BuiltinReports
         Dim strTempPath As String = String.Empty
         Dim ErrDesc As String = String.Empty
         Try
-            ' Any non-blank text in Tboj4Z sets fsTfN and ends the call. Nothing in this class
-            ' clears fsTfN. After it is set, later calls skip all enumeration, and
+            ' Any non-blank text in CancelTextBox sets mblnStopRequested and ends the call. Nothing in this class
+            ' clears mblnStopRequested. After it is set, later calls skip all enumeration, and
             ' EnumerateEntireDirectory stops after its current search result.
-            If Not Tboj4Z Is Nothing Then
-                If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) Then
-                    fsTfN = True
+            If Not CancelTextBox Is Nothing Then
+                If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim) Then
+                    mblnStopRequested = True
                     Exit Sub
                 End If
             End If
             ' Work proceeds when mobjDomainConnectionManager is set, when IsInteractive is anything but "N", or when it
             ' is "N" and mblnHasRights is True. Otherwise only the credentials error is logged.
             If mobjDomainConnectionManager IsNot Nothing OrElse If(IsInteractive = "N", mblnHasRights, True) Then
-                If Not fsTfN Then
+                If Not mblnStopRequested Then
                     ' With fromGroup True the caller passes a directory path directly, so the
                     ' lookup through GetADObjectPathCredUnChecked is skipped.
                     If Not fromGroup Then
@@ -79,7 +79,7 @@ Partial Public Class BuiltinReports
                         ' a group adds no rows. Every other token has its member list expanded
                         ' here.
                         If Not (lGroupToken = 2) And Not (lGroupToken = 517 Or lGroupToken = 515 Or lGroupToken = 516 Or lGroupToken = 514 Or lGroupToken = 513 Or lGroupToken = 518) Then
-                            ShowDetailedProgressTrack(ep, strTempPath, String.Empty, True, False)
+                            ShowDetailedProgressTrack(mstrRootFolder, strTempPath, String.Empty, True, False)
                             ' When mblnHasRights is True, binding uses the current process identity.
                             ' Otherwise it uses mstrDomainUserName and mstrDomainPassword. Every bind and status lookup in
                             ' this method follows the same rule.
@@ -313,7 +313,7 @@ Partial Public Class BuiltinReports
                 objRootEntry = New DirectoryEntry(strLdapPath)
             End If
             If objRootEntry IsNot Nothing Then
-                ShowDetailedProgressTrack(ep, MainGroupName, String.Empty, True, False)
+                ShowDetailedProgressTrack(mstrRootFolder, MainGroupName, String.Empty, True, False)
                 objSearch = New DirectorySearcher(objRootEntry, strFilter)
                 objSearch.SizeLimit = 0
                 objSearch.Filter = strFilter
@@ -348,9 +348,9 @@ Partial Public Class BuiltinReports
                             End If
                         End If
                     Next
-                    ' fsTfN is checked once per search result, so a stop takes effect only after
+                    ' mblnStopRequested is checked once per search result, so a stop takes effect only after
                     ' all SIDs of the current entry are handled.
-                    If fsTfN Then
+                    If mblnStopRequested Then
                         Exit For
                     End If
                 Next

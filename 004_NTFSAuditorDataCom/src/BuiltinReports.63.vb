@@ -65,8 +65,8 @@ Partial Public Class BuiltinReports
 
             'Get the access control list
             objFileSecurity = System.IO.Directory.GetAccessControl(strPath)
-            If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-                fsTfN = True
+            If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+                mblnStopRequested = True
             End If
             ' strSingleAccRights is computed once per folder, before the loop, and is passed
             ' unchanged to every row stored below.

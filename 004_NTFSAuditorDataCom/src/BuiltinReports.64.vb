@@ -213,9 +213,9 @@ Partial Public Class BuiltinReports
             ' share is scanned.
             DatabaseName = "NTFSSASV.ark"
             For j = 0 To varShareFoldersList.GetUpperBound(0) - 1
-                ' fsTfN is set by the scan when Tboj4Z holds text. Once it is set, no remaining
+                ' mblnStopRequested is set by the scan when CancelTextBox holds text. Once it is set, no remaining
                 ' share is processed.
-                If fsTfN = True Then
+                If mblnStopRequested = True Then
                     Exit For
                 End If
                 strServerName = GetServerNameFromUNCPath(CStr(varShareFoldersList(j)))
@@ -236,7 +236,7 @@ Partial Public Class BuiltinReports
     End Sub
     ''' <summary>
     ''' Collects access entries for one share: the root first, then the folders chosen by the
-    ''' sub-folder options. It stops early when Tboj4Z holds text.
+    ''' sub-folder options. It stops early when CancelTextBox holds text.
     ''' </summary>
     Private Sub GetVulnerabiltiesSubFolderForBrokenInheritance(strServerName As String, strShareFolderPath As String, blnIncludeSubFolders As Boolean, lngSubFolderLevel As Long, blnHideIdenticalPermissions As Boolean, strDomainName As String)
         Dim blnDomainFound As Boolean = False
@@ -253,7 +253,7 @@ Partial Public Class BuiltinReports
         Dim strFolder As String
         Dim strLevelFolder As String
         Try
-            ep = strShareFolderPath
+            mstrRootFolder = strShareFolderPath
             ' The domain controller lookup is skipped when this share's domain matches the one
             ' from the previous call, ignoring case. The comparison must run before
             ' AssignedDomainName is overwritten on the next line.
@@ -271,9 +271,9 @@ Partial Public Class BuiltinReports
                 If AssignedDomainController = System.String.Empty Then WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "GetVulnerabiltiesSubFolderForBrokenInheritance")
             End If
             ' The share root is always processed first. The loops below skip any entry equal to
-            ' ep, ordinal and case-sensitive, so the root is not stored twice.
-            ShowDetailedProgressTrack(ep, ep, "", False, False)
-            GetFolderObjectPermissionsForBrokenInheritance(strServerName, ep, blnHideIdenticalPermissions, strDomainName)
+            ' mstrRootFolder, ordinal and case-sensitive, so the root is not stored twice.
+            ShowDetailedProgressTrack(mstrRootFolder, mstrRootFolder, "", False, False)
+            GetFolderObjectPermissionsForBrokenInheritance(strServerName, mstrRootFolder, blnHideIdenticalPermissions, strDomainName)
             ' The two branches differ only in the full-traversal call. The level-based modes use
             ' the same helpers in both.
             If IncludeFile = True Then
@@ -281,16 +281,16 @@ Partial Public Class BuiltinReports
                 ' leaf option. It takes the level-based selection when a level is set or leaf is
                 ' chosen. In any other case only the root is processed.
                 If blnIncludeSubFolders And lngSubFolderLevel = 0 And IncludeLeaf = False Then
-                    TraverseDirectoryWithFileForVulnerabilities(blnIncludeSubFolders, ep, lstFolders)
+                    TraverseDirectoryWithFileForVulnerabilities(blnIncludeSubFolders, mstrRootFolder, lstFolders)
                     For Each strFileFolder In lstFolders
-                        ' This is checked before every folder. Any non-blank text in Tboj4Z ends
-                        ' this share and, through fsTfN, the whole run.
-                        If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-                            fsTfN = True
+                        ' This is checked before every folder. Any non-blank text in CancelTextBox ends
+                        ' this share and, through mblnStopRequested, the whole run.
+                        If CancelTextBox IsNot Nothing AndAlso Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+                            mblnStopRequested = True
                             Exit Sub
                         End If
-                        ShowDetailedProgressTrack(ep, strFileFolder, "", False, False)
-                        If Not String.Equals(strFileFolder, ep) Then GetFolderObjectPermissionsForBrokenInheritance(strServerName, strFileFolder, blnHideIdenticalPermissions, strDomainName)
+                        ShowDetailedProgressTrack(mstrRootFolder, strFileFolder, "", False, False)
+                        If Not String.Equals(strFileFolder, mstrRootFolder) Then GetFolderObjectPermissionsForBrokenInheritance(strServerName, strFileFolder, blnHideIdenticalPermissions, strDomainName)
                     Next
                 ElseIf lngSubFolderLevel <> 0 Or IncludeLeaf = True Then
                     ' The first True option wins, in the order Upto, Onlyon, After, Leaf. If none
@@ -305,24 +305,24 @@ Partial Public Class BuiltinReports
                         ProcessSVFolderLeafNLevels(strShareFolderPath, lstFolders)
                     End If
                     For Each strFileLevelFolder In lstFolders
-                        If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-                            fsTfN = True
+                        If CancelTextBox IsNot Nothing AndAlso Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+                            mblnStopRequested = True
                             Exit Sub
                         End If
-                        ShowDetailedProgressTrack(ep, strFileLevelFolder, "", False, False)
-                        If Not String.Equals(strFileLevelFolder, ep) Then GetFolderObjectPermissionsForBrokenInheritance(strServerName, strFileLevelFolder, blnHideIdenticalPermissions, strDomainName)
+                        ShowDetailedProgressTrack(mstrRootFolder, strFileLevelFolder, "", False, False)
+                        If Not String.Equals(strFileLevelFolder, mstrRootFolder) Then GetFolderObjectPermissionsForBrokenInheritance(strServerName, strFileLevelFolder, blnHideIdenticalPermissions, strDomainName)
                     Next
                 End If
             Else
                 If blnIncludeSubFolders And lngSubFolderLevel = 0 And IncludeLeaf = False Then
-                    TraverseDirectoryForVulnerabilities(blnIncludeSubFolders, ep, lstFolders)
+                    TraverseDirectoryForVulnerabilities(blnIncludeSubFolders, mstrRootFolder, lstFolders)
                     For Each strFolder In lstFolders
-                        If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-                            fsTfN = True
+                        If CancelTextBox IsNot Nothing AndAlso Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+                            mblnStopRequested = True
                             Exit Sub
                         End If
-                        ShowDetailedProgressTrack(ep, strFolder, "", False, False)
-                        If Not String.Equals(strFolder, ep) Then GetFolderObjectPermissionsForBrokenInheritance(strServerName, strFolder, blnHideIdenticalPermissions, strDomainName)
+                        ShowDetailedProgressTrack(mstrRootFolder, strFolder, "", False, False)
+                        If Not String.Equals(strFolder, mstrRootFolder) Then GetFolderObjectPermissionsForBrokenInheritance(strServerName, strFolder, blnHideIdenticalPermissions, strDomainName)
                     Next
                 ElseIf lngSubFolderLevel <> 0 Or IncludeLeaf = True Then
                     If IncludeUpto = True Then
@@ -335,12 +335,12 @@ Partial Public Class BuiltinReports
                         ProcessSVFolderLeafNLevels(strShareFolderPath, lstFolders)
                     End If
                     For Each strLevelFolder In lstFolders
-                        If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-                            fsTfN = True
+                        If CancelTextBox IsNot Nothing AndAlso Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+                            mblnStopRequested = True
                             Exit Sub
                         End If
-                        ShowDetailedProgressTrack(ep, strLevelFolder, "", False, False)
-                        If Not String.Equals(strLevelFolder, ep) Then GetFolderObjectPermissionsForBrokenInheritance(strServerName, strLevelFolder, blnHideIdenticalPermissions, strDomainName)
+                        ShowDetailedProgressTrack(mstrRootFolder, strLevelFolder, "", False, False)
+                        If Not String.Equals(strLevelFolder, mstrRootFolder) Then GetFolderObjectPermissionsForBrokenInheritance(strServerName, strLevelFolder, blnHideIdenticalPermissions, strDomainName)
                     Next
                 End If
             End If

@@ -168,10 +168,10 @@ Partial Public Class BuiltinReports
         strReportFolderPath = ""
 
         Try
-            ' Any non-blank text in Tboj4Z sets fsTfN. This method still reports the current
+            ' Any non-blank text in CancelTextBox sets mblnStopRequested. This method still reports the current
             ' folder, but the callers' loops stop on the flag.
-            If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) Then
-                fsTfN = True
+            If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim) Then
+                mblnStopRequested = True
             End If
             strVulnerabilitiesServerPath = GetServerNameFromUNCPath(strPathName)
             AssignedServerName = strVulnerabilitiesServerPath
@@ -333,11 +333,11 @@ Partial Public Class BuiltinReports
         ' If this fails, subdirectoryEntries stays Nothing and the subfolder loop is skipped. The
         ' files are still tried.
         subdirectoryEntries = System.IO.Directory.GetDirectories(targetDirectory)
-        If Not Me.Tboj4Z Is Nothing Then
+        If Not Me.CancelTextBox Is Nothing Then
             ' The cancel check runs once per call, after listing but before any entry is added.
             ' The files of this folder are then not added either.
-            If Not String.IsNullOrEmpty(Me.Tboj4Z.Text.Trim) Then
-                fsTfN = True
+            If Not String.IsNullOrEmpty(Me.CancelTextBox.Text.Trim) Then
+                mblnStopRequested = True
                 Exit Sub
             End If
         End If
@@ -369,9 +369,9 @@ Partial Public Class BuiltinReports
                         End If
 
                     End If
-                    ' Once fsTfN is set, no more subfolders are added. In this version the files
+                    ' Once mblnStopRequested is set, no more subfolders are added. In this version the files
                     ' below are still added.
-                    If fsTfN = False Then
+                    If mblnStopRequested = False Then
                         lstFolderPath.Add(subdirectory)
                         If blnEnumSubFolder = True Then
                             TraverseDirectoryWithFileForVulnerabilities(blnEnumSubFolder, subdirectory, lstFolderPath)
@@ -401,7 +401,7 @@ Skip_dir:
 
     ''' <summary>
     ''' Same walk and filters as the file version, without files. Each accepted subfolder is also
-    ''' inserted into the search table under ep as it is found.
+    ''' inserted into the search table under mstrRootFolder as it is found.
     ''' </summary>
     Public Sub TraverseDirectoryForVulnerabilities(ByVal blnEnumSubFolder As Boolean, ByVal targetDirectory As String, lstFolderPath As List(Of String))
         Dim subdirectoryEntries As String()
@@ -411,9 +411,9 @@ Skip_dir:
 
         On Error Resume Next
         subdirectoryEntries = System.IO.Directory.GetDirectories(targetDirectory)
-        If Not Me.Tboj4Z Is Nothing Then
-            If Not String.IsNullOrEmpty(Me.Tboj4Z.Text.Trim) = True Then
-                fsTfN = True
+        If Not Me.CancelTextBox Is Nothing Then
+            If Not String.IsNullOrEmpty(Me.CancelTextBox.Text.Trim) = True Then
+                mblnStopRequested = True
                 Exit Sub
             End If
         End If
@@ -441,8 +441,8 @@ Skip_dir:
                             Next
                         End If
                     End If
-                    If fsTfN = False Then
-                        ShowDetailedProgressTrack(ep, subdirectory, "", False, False)
+                    If mblnStopRequested = False Then
+                        ShowDetailedProgressTrack(mstrRootFolder, subdirectory, "", False, False)
                         lstFolderPath.Add(subdirectory)
 
                         If blnEnumSubFolder = True Then
@@ -467,7 +467,7 @@ Skip_dir:
     ''' <summary>
     ''' All the arrays are read in parallel by the same index, so each must have at least as many
     ''' elements as varShareFoldersList. The loop stops one short of the upper bound: with an upper
-    ''' bound of 3, shares 0 to 2 are scanned. It also stops at the first share reached while fsTfN
+    ''' bound of 3, shares 0 to 2 are scanned. It also stops at the first share reached while mblnStopRequested
     ''' is True.
     ''' </summary>
     Public Sub VulnerabilitiesSharesForDisableAccount(varShareFoldersList As Object(),
@@ -484,9 +484,9 @@ Skip_dir:
             mstrPermissionTable = strTableName2
             DatabaseName = "NTFSSASV.ark"
             For lngIndex = 0 To varShareFoldersList.GetUpperBound(0) - 1
-                ' Nothing here resets fsTfN. Once it is True, the remaining shares are not
+                ' Nothing here resets mblnStopRequested. Once it is True, the remaining shares are not
                 ' scanned.
-                If Not fsTfN Then
+                If Not mblnStopRequested Then
                     strTrustee = GetServerNameFromUNCPath(varShareFoldersList(lngIndex))
                     strShareUNCPath = CStr(varShareFoldersList(lngIndex))
                     Me.IncludeUpto = varEnumIncludeUptoList(lngIndex)
@@ -523,7 +523,7 @@ Skip_dir:
         blnIsSameDomain = False
         Try
 
-            ep = strPath
+            mstrRootFolder = strPath
             ' The domain lookup is skipped when this share's domain matches the previous one,
             ' ignoring case, and AssignedDomainController is reused. An empty AssignedDomainName
             ' always forces a lookup.
@@ -545,10 +545,10 @@ Skip_dir:
                     End If
                 End If
             End If
-            ' The root is inserted and scanned first. The loops below skip entries equal to ep
+            ' The root is inserted and scanned first. The loops below skip entries equal to mstrRootFolder
             ' (case-sensitive compare), so the root is not scanned twice.
-            ShowDetailedProgressTrack(ep, ep, "", False, False)
-            GetFolderObjectPermissionsForDisableAccount(strServerName, ep, chkHideIdenticalPermissions, strDomainName)
+            ShowDetailedProgressTrack(mstrRootFolder, mstrRootFolder, "", False, False)
+            GetFolderObjectPermissionsForDisableAccount(strServerName, mstrRootFolder, chkHideIdenticalPermissions, strDomainName)
 
             If Me.IncludeFile Then
 
@@ -558,16 +558,16 @@ Skip_dir:
                 ' leaf option, only the root is scanned.
                 If chkIncludeSubFolders And lngSubfolderlevel = 0 And Me.IncludeLeaf = False Then
 
-                    TraverseDirectoryWithFileForVulnerabilities(chkIncludeSubFolders, ep, lstFolderPath)
+                    TraverseDirectoryWithFileForVulnerabilities(chkIncludeSubFolders, mstrRootFolder, lstFolderPath)
 
                     For Each strFilepath As String In lstFolderPath
                         ' Checked before each path. Rows already written for earlier paths stay.
-                        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) = True Then
-                            fsTfN = True
+                        If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim) = True Then
+                            mblnStopRequested = True
                             Exit Sub
                         End If
-                        ShowDetailedProgressTrack(ep, strFilepath, "", False, False)
-                        If Not String.Equals(strFilepath, ep) Then
+                        ShowDetailedProgressTrack(mstrRootFolder, strFilepath, "", False, False)
+                        If Not String.Equals(strFilepath, mstrRootFolder) Then
                             GetFolderObjectPermissionsForDisableAccount(strServerName, strFilepath, chkHideIdenticalPermissions, strDomainName)
                         End If
                     Next
@@ -583,12 +583,12 @@ Skip_dir:
                         ProcessSVFolderLeafNLevels(strPath, lstFolderPath)
                     End If
                     For Each strFilepath As String In lstFolderPath
-                        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) = True Then
-                            fsTfN = True
+                        If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim) = True Then
+                            mblnStopRequested = True
                             Exit Sub
                         End If
-                        ShowDetailedProgressTrack(ep, strFilepath, "", False, False)
-                        If Not String.Equals(strFilepath, ep) Then
+                        ShowDetailedProgressTrack(mstrRootFolder, strFilepath, "", False, False)
+                        If Not String.Equals(strFilepath, mstrRootFolder) Then
                             GetFolderObjectPermissionsForDisableAccount(strServerName, strFilepath, chkHideIdenticalPermissions, strDomainName)
                         End If
                     Next
@@ -596,15 +596,15 @@ Skip_dir:
             Else
                 If chkIncludeSubFolders And lngSubfolderlevel = 0 And Me.IncludeLeaf = False Then
 
-                    TraverseDirectoryForVulnerabilities(chkIncludeSubFolders, ep, lstFolderPath)
+                    TraverseDirectoryForVulnerabilities(chkIncludeSubFolders, mstrRootFolder, lstFolderPath)
 
                     For Each strFilepath As String In lstFolderPath
-                        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) = True Then
-                            fsTfN = True
+                        If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim) = True Then
+                            mblnStopRequested = True
                             Exit Sub
                         End If
-                        ShowDetailedProgressTrack(ep, strFilepath, "", False, False)
-                        If Not String.Equals(strFilepath, ep) Then
+                        ShowDetailedProgressTrack(mstrRootFolder, strFilepath, "", False, False)
+                        If Not String.Equals(strFilepath, mstrRootFolder) Then
                             GetFolderObjectPermissionsForDisableAccount(strServerName, strFilepath, chkHideIdenticalPermissions, strDomainName)
                         End If
                     Next
@@ -621,13 +621,13 @@ Skip_dir:
                         ProcessSVFolderLeafNLevels(strPath, lstFolderPath)
                     End If
                     For Each strFilepath As String In lstFolderPath
-                        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) = True Then
-                            fsTfN = True
+                        If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim) = True Then
+                            mblnStopRequested = True
                             Exit Sub
                         End If
 
-                        ShowDetailedProgressTrack(ep, strFilepath, "", False, False)
-                        If Not String.Equals(strFilepath, ep) Then
+                        ShowDetailedProgressTrack(mstrRootFolder, strFilepath, "", False, False)
+                        If Not String.Equals(strFilepath, mstrRootFolder) Then
                             GetFolderObjectPermissionsForDisableAccount(strServerName, strFilepath, chkHideIdenticalPermissions, strDomainName)
                         End If
                     Next

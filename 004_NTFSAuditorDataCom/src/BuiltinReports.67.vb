@@ -57,10 +57,10 @@ Partial Public Class BuiltinReports
         ef.Clear()
         Dim strFileSystemType As String = ""
         Try
-            ' Any non-blank text in Tboj4Z means the user asked to stop. fsTfN carries that
+            ' Any non-blank text in CancelTextBox means the user asked to stop. mblnStopRequested carries that
             ' request back to the share loop, which then skips the remaining shares.
-            If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-                fsTfN = True
+            If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+                mblnStopRequested = True
                 Return
             End If
             strServerName = GetServerNameFromUNCPath(strObjectPath)
@@ -232,7 +232,7 @@ Partial Public Class BuiltinReports
             For intCnt = 0 To varShareFoldersList.GetUpperBound(0) - 1
                 ' Checked before every share so that a stop requested during the previous share
                 ' ends the run here.
-                If fsTfN = False Then
+                If mblnStopRequested = False Then
                     strSerMName = GetServerNameFromUNCPath(varShareFoldersList(intCnt))
                     strShareUNCPath = CStr(varShareFoldersList(intCnt))
                     fo = GetExceptionalPermissions4DenyAccess(ReportId)
@@ -275,9 +275,9 @@ Partial Public Class BuiltinReports
         Dim objDeAdvancedSearcher As Object = Nothing
         Dim subSourceDomainName As Object = Nothing
         Try
-            ' ep is the share root for this call. Every il call receives it, and every subfolder
+            ' mstrRootFolder is the share root for this call. Every il call receives it, and every subfolder
             ' is compared against it.
-            ep = strObjectPath
+            mstrRootFolder = strObjectPath
 
             ' The comparison must happen before AssignedDomainName is overwritten below. A share
             ' in the same domain as the previous share reuses the domain controller found earlier
@@ -304,27 +304,27 @@ Partial Public Class BuiltinReports
 
             ' The root is recorded before any subfolder, so a root failure still lets the
             ' subfolders run, since that method catches its own errors.
-            ShowDetailedProgressTrack(ep, ep, "", False, False)
-            GetVulnerabilitiesACEListForDestructiveAccess(strServerName, ep, blnHideIdenticalPermissons, strDomainName)
+            ShowDetailedProgressTrack(mstrRootFolder, mstrRootFolder, "", False, False)
+            GetVulnerabilitiesACEListForDestructiveAccess(strServerName, mstrRootFolder, blnHideIdenticalPermissons, strDomainName)
             If IncludeFile Then
                 ' The full traversal runs only when the enumeration flag is set, the subfolder
                 ' level is 0 and leaf mode is off. Otherwise the include modes are tried in the
                 ' order Upto, Onlyon, After, Leaf, and the first one set wins.
                 If blnEnumLocalSharedFolderslevel And lngSubFolderError = 0 And Not IncludeLeaf Then
-                    TraverseDirectoryWithFileForVulnerabilities(blnEnumLocalSharedFolderslevel, ep, strSubFolders)
+                    TraverseDirectoryWithFileForVulnerabilities(blnEnumLocalSharedFolderslevel, mstrRootFolder, strSubFolders)
                     For Each ssFolder In strSubFolders
                         ' The stop request is checked before every subfolder, so a stop takes
                         ' effect within one folder.
-                        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-                            fsTfN = True
+                        If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+                            mblnStopRequested = True
                             Return
                         End If
-                        ShowDetailedProgressTrack(ep, ssFolder, "", False, False)
+                        ShowDetailedProgressTrack(mstrRootFolder, ssFolder, "", False, False)
 
                         ' The root was already recorded above, so it is skipped if the list
                         ' contains it. String.Equals is case-sensitive here, so a differently
                         ' cased root would be recorded twice.
-                        If Not String.Equals(ssFolder, ep) Then
+                        If Not String.Equals(ssFolder, mstrRootFolder) Then
                             GetVulnerabilitiesACEListForDestructiveAccess(strServerName, ssFolder, blnHideIdenticalPermissons, strDomainName)
                         End If
                     Next
@@ -339,26 +339,26 @@ Partial Public Class BuiltinReports
                         ProcessSVFolderLeafNLevels(strObjectPath, strSubFolders)
                     End If
                     For Each ssFolder In strSubFolders
-                        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-                            fsTfN = True
+                        If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+                            mblnStopRequested = True
                             Return
                         End If
-                        ShowDetailedProgressTrack(ep, ssFolder, "", False, False)
-                        If Not String.Equals(ssFolder, ep) Then
+                        ShowDetailedProgressTrack(mstrRootFolder, ssFolder, "", False, False)
+                        If Not String.Equals(ssFolder, mstrRootFolder) Then
                             GetVulnerabilitiesACEListForDestructiveAccess(strServerName, ssFolder, blnHideIdenticalPermissons, strDomainName)
                         End If
                     Next
                 End If
             Else
                 If blnEnumLocalSharedFolderslevel And lngSubFolderError = 0 And Not IncludeLeaf Then
-                    TraverseDirectoryForVulnerabilities(blnEnumLocalSharedFolderslevel, ep, strSubFolders)
+                    TraverseDirectoryForVulnerabilities(blnEnumLocalSharedFolderslevel, mstrRootFolder, strSubFolders)
                     For Each ssFolder In strSubFolders
-                        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-                            fsTfN = True
+                        If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+                            mblnStopRequested = True
                             Return
                         End If
-                        ShowDetailedProgressTrack(ep, ssFolder, "", False, False)
-                        If Not String.Equals(ssFolder, ep) Then
+                        ShowDetailedProgressTrack(mstrRootFolder, ssFolder, "", False, False)
+                        If Not String.Equals(ssFolder, mstrRootFolder) Then
                             GetVulnerabilitiesACEListForDestructiveAccess(strServerName, ssFolder, blnHideIdenticalPermissons, strDomainName)
                         End If
                     Next
@@ -373,12 +373,12 @@ Partial Public Class BuiltinReports
                         ProcessSVFolderLeafNLevels(strObjectPath, strSubFolders)
                     End If
                     For Each ssFolder In strSubFolders
-                        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-                            fsTfN = True
+                        If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+                            mblnStopRequested = True
                             Return
                         End If
-                        ShowDetailedProgressTrack(ep, ssFolder, "", False, False)
-                        If Not String.Equals(ssFolder, ep) Then
+                        ShowDetailedProgressTrack(mstrRootFolder, ssFolder, "", False, False)
+                        If Not String.Equals(ssFolder, mstrRootFolder) Then
                             GetVulnerabilitiesACEListForDestructiveAccess(strServerName, ssFolder, blnHideIdenticalPermissons, strDomainName)
                         End If
                     Next

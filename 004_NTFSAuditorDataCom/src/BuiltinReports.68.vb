@@ -76,10 +76,10 @@ Partial Public Class BuiltinReports
         Dim Plevel As String = ""
 
         Try
-            ' Any non-blank text in Tboj4Z means the scan was cancelled. fsTfN tells the share
+            ' Any non-blank text in CancelTextBox means the scan was cancelled. mblnStopRequested tells the share
             ' loop in VulnerabilitiesSharesForDenyAccess to stop.
-            If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) Then
-                fsTfN = True
+            If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim) Then
+                mblnStopRequested = True
                 Exit Sub
             End If
 
@@ -409,8 +409,8 @@ Partial Public Class BuiltinReports
             ' The loop runs from 0 to GetUpperBound(0) - 1. Every parallel list must have at least
             ' that many entries.
             For varCount = 0 To varShareFoldersList.GetUpperBound(0) - 1
-                ' fsTfN is not reset here. Once a cancel is seen, no further share is scanned.
-                If fsTfN = False Then
+                ' mblnStopRequested is not reset here. Once a cancel is seen, no further share is scanned.
+                If mblnStopRequested = False Then
                     currentServerName = GetServerNameFromUNCPath(varShareFoldersList(varCount))
                     strShareUNCPath = CStr(varShareFoldersList(varCount))
                     IncludeUpto = varEnumIncludeUptoList(varCount)
@@ -453,7 +453,7 @@ Partial Public Class BuiltinReports
         Dim automateLogs As Object = Nothing
 
         Try
-            ep = argShareFolderName
+            mstrRootFolder = argShareFolderName
             ' The previous AssignedDomainName must be compared before it is overwritten below.
             ' This lets consecutive shares in the same domain skip the domain controller lookup.
             If Not String.IsNullOrEmpty(AssignedDomainName) Then
@@ -475,25 +475,25 @@ Partial Public Class BuiltinReports
                 End If
             End If
 
-            ' The root is processed here. The loops below skip any entry equal to ep
+            ' The root is processed here. The loops below skip any entry equal to mstrRootFolder
             ' (case-sensitive) so the root is not reported twice.
-            ShowDetailedProgressTrack(ep, ep, "", False, False)
-            GetFolderObjectPermissionsForDenyAccess(argCurrentServerName, ep, argSecurity, argShareDomainName)
+            ShowDetailedProgressTrack(mstrRootFolder, mstrRootFolder, "", False, False)
+            GetFolderObjectPermissionsForDenyAccess(argCurrentServerName, mstrRootFolder, argSecurity, argShareDomainName)
 
             If IncludeFile = True Then
                 ' Full enumeration applies only with the flag set, level 0 and leaf mode off. Any
                 ' other level or leaf mode falls to the level branch.
                 If argEnumShareFolders = True And argSubFolderlevel = 0 And IncludeLeaf = False Then
-                    TraverseDirectoryWithFileForVulnerabilities(argEnumShareFolders, ep, subfolderColl)
+                    TraverseDirectoryWithFileForVulnerabilities(argEnumShareFolders, mstrRootFolder, subfolderColl)
                     For Each folderName As String In subfolderColl
-                        ' A cancel exits before the next folder is read, leaving fsTfN set for the
+                        ' A cancel exits before the next folder is read, leaving mblnStopRequested set for the
                         ' share loop.
-                        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) Then
-                            fsTfN = True
+                        If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim) Then
+                            mblnStopRequested = True
                             Exit Sub
                         End If
-                        ShowDetailedProgressTrack(ep, folderName, "", False, False)
-                        If Not String.Equals(folderName, ep) Then
+                        ShowDetailedProgressTrack(mstrRootFolder, folderName, "", False, False)
+                        If Not String.Equals(folderName, mstrRootFolder) Then
                             GetFolderObjectPermissionsForDenyAccess(argCurrentServerName, folderName, argSecurity, argShareDomainName)
                         End If
                     Next
@@ -511,12 +511,12 @@ Partial Public Class BuiltinReports
                     End If
 
                     For Each folderName As String In subfolderColl
-                        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) Then
-                            fsTfN = True
+                        If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim) Then
+                            mblnStopRequested = True
                             Exit Sub
                         End If
-                        ShowDetailedProgressTrack(ep, folderName, "", False, False)
-                        If Not String.Equals(folderName, ep) Then
+                        ShowDetailedProgressTrack(mstrRootFolder, folderName, "", False, False)
+                        If Not String.Equals(folderName, mstrRootFolder) Then
                             GetFolderObjectPermissionsForDenyAccess(argCurrentServerName, folderName, argSecurity, argShareDomainName)
                         End If
                     Next
@@ -524,18 +524,18 @@ Partial Public Class BuiltinReports
             Else
                 ' The same flow as above, without files in the traversal.
                 If argEnumShareFolders = True And argSubFolderlevel = 0 And IncludeLeaf = False Then
-                    TraverseDirectoryForVulnerabilities(argEnumShareFolders, ep, subfolderColl)
+                    TraverseDirectoryForVulnerabilities(argEnumShareFolders, mstrRootFolder, subfolderColl)
                     For Each folderName As String In subfolderColl
                         ' In this loop the folder's security information is read before the cancel
                         ' check.
-                        ShowDetailedProgressTrack(ep, folderName, "", False, False)
-                        If Tboj4Z IsNot Nothing Then
-                            If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) Then
-                                fsTfN = True
+                        ShowDetailedProgressTrack(mstrRootFolder, folderName, "", False, False)
+                        If CancelTextBox IsNot Nothing Then
+                            If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim) Then
+                                mblnStopRequested = True
                                 Exit Sub
                             End If
                         End If
-                        If Not String.Equals(folderName, ep) Then
+                        If Not String.Equals(folderName, mstrRootFolder) Then
                             GetFolderObjectPermissionsForDenyAccess(argCurrentServerName, folderName, argSecurity, argShareDomainName)
                         End If
                     Next
@@ -551,12 +551,12 @@ Partial Public Class BuiltinReports
                     End If
 
                     For Each folderName As String In subfolderColl
-                        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) Then
-                            fsTfN = True
+                        If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim) Then
+                            mblnStopRequested = True
                             Exit Sub
                         End If
-                        ShowDetailedProgressTrack(ep, folderName, "", False, False)
-                        If Not String.Equals(folderName, ep) Then
+                        ShowDetailedProgressTrack(mstrRootFolder, folderName, "", False, False)
+                        If Not String.Equals(folderName, mstrRootFolder) Then
                             GetFolderObjectPermissionsForDenyAccess(argCurrentServerName, folderName, argSecurity, argShareDomainName)
                         End If
                     Next

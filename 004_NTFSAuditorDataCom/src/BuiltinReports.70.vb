@@ -174,10 +174,10 @@ Partial Public Class BuiltinReports
         Dim objGroupSID1 As System.Security.Principal.SecurityIdentifier
         Dim strAccountType As String = String.Empty
         Try
-            ' A non-blank Tboj4Z is the stop request. Here it only sets fsTfN; this folder is
+            ' A non-blank CancelTextBox is the stop request. Here it only sets mblnStopRequested; this folder is
             ' still processed, and the share loop stops before the next share.
-            If Not String.IsNullOrEmpty(Me.Tboj4Z.Text.Trim) Then
-                Me.fsTfN = True
+            If Not String.IsNullOrEmpty(Me.CancelTextBox.Text.Trim) Then
+                Me.mblnStopRequested = True
             End If
             pstrServerName = GetServerNameFromUNCPath(strFolderPath)
             Me.AssignedServerName = pstrServerName
@@ -567,7 +567,7 @@ Partial Public Class BuiltinReports
     End Sub
     ''' <summary>
     ''' Reports each share in varShareFoldersList with the options found at the same index of the
-    ''' other arrays. It stops early once a stop request has set fsTfN.
+    ''' other arrays. It stops early once a stop request has set mblnStopRequested.
     ''' </summary>
     Sub VulnerabilitiesSharesForNestedGroupMembers(varShareFoldersList As Object(), varEnumShareFolderslevel As Object(), varSubFolderlevelList As Object(), strTableName1 As String, strTableName2 As String, blnHideIdenticalPermissons As Boolean, varShareDomainList As Object(), varEnumIncludeUptoList As Object(), varEnumIncludeOnlyonList As Object(), varEnumIncludeAfterList As Object(), varEnumIncludeLeafList As Object())
         Dim strServerName As String = String.Empty
@@ -584,9 +584,9 @@ Partial Public Class BuiltinReports
             Dim intUbound As Integer = varShareFoldersList.GetUpperBound(0) - 1
 
             For i = 0 To intUbound
-                ' Once fsTfN is True the remaining shares are skipped; nothing in this method
+                ' Once mblnStopRequested is True the remaining shares are skipped; nothing in this method
                 ' resets it.
-                If Me.fsTfN = False Then
+                If Me.mblnStopRequested = False Then
                     strServerName = GetServerNameFromUNCPath(CType(varShareFoldersList(i), String))
                     Me.IncludeUpto = CType(varEnumIncludeUptoList(i), Boolean)
 
@@ -629,7 +629,7 @@ Partial Public Class BuiltinReports
         Try
             ''''''''''''''''''''''''Assign the values for the global variables'''''''''''''''''''''''''''
 
-            ep = strFolderPath
+            mstrRootFolder = strFolderPath
 
             ' The domain controller is looked up only when the domain differs, case-insensitively,
             ' from the previous share's. AssignedDomainName is updated before the lookup, so after
@@ -657,11 +657,11 @@ Partial Public Class BuiltinReports
                     End If
                 End If
             End If
-            ' The share root is reported first. The loops below skip an entry equal to ep so it is
+            ' The share root is reported first. The loops below skip an entry equal to mstrRootFolder so it is
             ' not reported twice. The match is ordinal and case-sensitive, so the root under
             ' different casing would be processed again.
-            ShowDetailedProgressTrack(ep, ep, String.Empty, False, False)
-            nv(strServerName, ep, blnHideIdenticalPermissions, strDomainName)
+            ShowDetailedProgressTrack(mstrRootFolder, mstrRootFolder, String.Empty, False, False)
+            nv(strServerName, mstrRootFolder, blnHideIdenticalPermissions, strDomainName)
 
             If IncludeFile Then
                 ' blnFolderLevel with level 0 and IncludeLeaf off takes only the root level. A
@@ -672,18 +672,18 @@ Partial Public Class BuiltinReports
                 If blnFolderLevel And lngSubFolderLevel = 0 And Not IncludeLeaf Then
                     'Fetch only files at the root level
 
-                    TraverseDirectoryWithFileForVulnerabilities(blnFolderLevel, ep, lstFilesCollection)
+                    TraverseDirectoryWithFileForVulnerabilities(blnFolderLevel, mstrRootFolder, lstFilesCollection)
 
                     For Each strFilePath As String In lstFilesCollection
 
                         ' This is checked before each item, so a stop request ends the share at
-                        ' the next item and sets fsTfN for the share loop.
-                        If Not String.IsNullOrEmpty(Me.Tboj4Z.Text.Trim) Then
-                            Me.fsTfN = True
+                        ' the next item and sets mblnStopRequested for the share loop.
+                        If Not String.IsNullOrEmpty(Me.CancelTextBox.Text.Trim) Then
+                            Me.mblnStopRequested = True
                             Return
                         End If
-                        ShowDetailedProgressTrack(ep, strFilePath, String.Empty, False, False)
-                        If Not String.Equals(strFilePath, ep) Then
+                        ShowDetailedProgressTrack(mstrRootFolder, strFilePath, String.Empty, False, False)
+                        If Not String.Equals(strFilePath, mstrRootFolder) Then
                             nv(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
                         End If
 
@@ -706,12 +706,12 @@ Partial Public Class BuiltinReports
 
                         For Each strFilePath As String In lstFilesCollection
 
-                            If Not String.IsNullOrEmpty(Me.Tboj4Z.Text.Trim) Then
-                                Me.fsTfN = True
+                            If Not String.IsNullOrEmpty(Me.CancelTextBox.Text.Trim) Then
+                                Me.mblnStopRequested = True
                                 Return
                             End If
-                            ShowDetailedProgressTrack(ep, strFilePath, String.Empty, False, False)
-                            If Not String.Equals(strFilePath, ep) Then
+                            ShowDetailedProgressTrack(mstrRootFolder, strFilePath, String.Empty, False, False)
+                            If Not String.Equals(strFilePath, mstrRootFolder) Then
                                 nv(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
                             End If
                         Next
@@ -723,14 +723,14 @@ Partial Public Class BuiltinReports
                 If blnFolderLevel And lngSubFolderLevel = 0 And Not IncludeLeaf Then
                     'Fetch only the root level folders
 
-                    TraverseDirectoryForVulnerabilities(blnFolderLevel, ep, lstFilesCollection)
+                    TraverseDirectoryForVulnerabilities(blnFolderLevel, mstrRootFolder, lstFilesCollection)
                     For Each strFilePath As String In lstFilesCollection
-                        If Not String.IsNullOrEmpty(Me.Tboj4Z.Text.Trim) Then
-                            Me.fsTfN = True
+                        If Not String.IsNullOrEmpty(Me.CancelTextBox.Text.Trim) Then
+                            Me.mblnStopRequested = True
                             Return
                         End If
-                        ShowDetailedProgressTrack(ep, strFilePath, String.Empty, False, False)
-                        If Not String.Equals(strFilePath, ep) Then
+                        ShowDetailedProgressTrack(mstrRootFolder, strFilePath, String.Empty, False, False)
+                        If Not String.Equals(strFilePath, mstrRootFolder) Then
                             nv(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
                         End If
 
@@ -754,13 +754,13 @@ Partial Public Class BuiltinReports
                         ' This check runs once before the loop, unlike the branches above. A stop
                         ' request made during the loop takes effect only after every collected
                         ' folder is processed.
-                        If Not String.IsNullOrEmpty(Me.Tboj4Z.Text.Trim) Then
-                            Me.fsTfN = True
+                        If Not String.IsNullOrEmpty(Me.CancelTextBox.Text.Trim) Then
+                            Me.mblnStopRequested = True
                             Return
                         End If
                         For Each strFilePath As String In lstFilesCollection
-                            ShowDetailedProgressTrack(ep, strFilePath, String.Empty, False, False)
-                            If Not String.Equals(strFilePath, ep) Then
+                            ShowDetailedProgressTrack(mstrRootFolder, strFilePath, String.Empty, False, False)
+                            If Not String.Equals(strFilePath, mstrRootFolder) Then
                                 nv(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
                             End If
                         Next

@@ -246,7 +246,7 @@ Partial Public Class BuiltinReports
                 rules = Shrdfol.GetAccessRules(True, True, GetType(SecurityIdentifier))
             End If
 
-            ShowDetailedProgressTrack(ep, ShareFolderPath, "", False, False)
+            ShowDetailedProgressTrack(mstrRootFolder, ShareFolderPath, "", False, False)
 
             RootShareFolderName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             RootShareFolderName = Path.GetFileName(RootShareFolderName)
@@ -327,11 +327,11 @@ Partial Public Class BuiltinReports
                 End If
 
 
-                ' Checked once per rule. Non-empty text in Tboj4Z sets fsTfN and leaves at once,
+                ' Checked once per rule. Non-empty text in CancelTextBox sets mblnStopRequested and leaves at once,
                 ' so the remaining rules are skipped; Finally still runs.
-                If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
+                If CancelTextBox IsNot Nothing AndAlso Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
 
-                    fsTfN = True
+                    mblnStopRequested = True
 
                     Exit Sub
 
@@ -344,7 +344,7 @@ Partial Public Class BuiltinReports
                     ThreadedGroups.Clear()
                     InhstrnglistFolder.Length = 0
 
-                    ShowDetailedProgressTrack(ep, CStr(CInt(ObjectTypeOfReports)), String.Empty, True, False)
+                    ShowDetailedProgressTrack(mstrRootFolder, CStr(CInt(ObjectTypeOfReports)), String.Empty, True, False)
 
                     ThreadedGroups = GetMemberShipInformationForNestedGroupsInVulnerabilities(ObjectTypeOfReports, acctname, AssignedServerName, ShareName, ShareFolderName, ShareFolderPath, arulevalue, ainherited, aapplyto, arights, StrDomainName, False)
 
@@ -511,9 +511,9 @@ Partial Public Class BuiltinReports
         Try
 
 
-            If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
+            If CancelTextBox IsNot Nothing AndAlso Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
 
-                fsTfN = True
+                mblnStopRequested = True
 
                 Exit Sub
 
@@ -550,7 +550,7 @@ Partial Public Class BuiltinReports
 
             End If
 
-            ShowDetailedProgressTrack(ep, srvgroupname, String.Empty, True, False)
+            ShowDetailedProgressTrack(mstrRootFolder, srvgroupname, String.Empty, True, False)
 
             Dim level As Integer = 2
             ' -1 is MAX_PREFERRED_LENGTH, so the API allocates a buffer large enough for every

@@ -53,11 +53,11 @@ Partial Public Class BuiltinReports
         Dim strSid As System.Security.Principal.SecurityIdentifier = Nothing
         Dim SharefolderPathType As String = String.Empty
         Try
-            ' A non-empty Tboj4Z text sets fsTfN and returns at once. Every further call returns
+            ' A non-empty CancelTextBox text sets mblnStopRequested and returns at once. Every further call returns
             ' the same way while the text stays non-empty, and
-            ' EnumerateEntireDirectoryForVulnerabilities stops on fsTfN as well.
-            If Not Tboj4Z Is Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-                fsTfN = True
+            ' EnumerateEntireDirectoryForVulnerabilities stops on mblnStopRequested as well.
+            If Not CancelTextBox Is Nothing AndAlso Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+                mblnStopRequested = True
                 Exit Sub
             End If
 
@@ -70,9 +70,9 @@ Partial Public Class BuiltinReports
                 WriteToLog(5, "Unable to access domain controller with current credentials", "Built-in Reports", "GetMembershipForGroupFromDCForNestedGroupsInVulnerabilities")
                 Exit Try
             End If
-            ' fsTfN is a field that nothing in this method clears, so once it is set, every later
+            ' mblnStopRequested is a field that nothing in this method clears, so once it is set, every later
             ' call stops here.
-            If fsTfN Then
+            If mblnStopRequested Then
                 Exit Try
             End If
             ' Recursive calls pass a DirectoryEntry path with fromGroup = True, so only the
@@ -107,7 +107,7 @@ Partial Public Class BuiltinReports
             ' search instead of reading member. A token of 2 matches neither branch, so such a
             ' group is neither expanded nor searched.
             If lngPrimaryGroupToken <> 2 And (lngPrimaryGroupToken <> 517 And lngPrimaryGroupToken <> 515 And lngPrimaryGroupToken <> 516 And lngPrimaryGroupToken <> 514 And lngPrimaryGroupToken <> 513 And lngPrimaryGroupToken <> 518) Then
-                ShowDetailedProgressTrack(ep, Grouppath, String.Empty, True, False)
+                ShowDetailedProgressTrack(mstrRootFolder, Grouppath, String.Empty, True, False)
                 If mblnHasRights Then
                     ' With mblnHasRights True the current credentials are used. Otherwise mstrDomainUserName and
                     ' mstrDomainPassword are passed as user name and password, and every bind below follows
@@ -287,7 +287,7 @@ Partial Public Class BuiltinReports
                 objDomain = New DirectoryEntry(strDomainADsPath)
             End If
             If Not objDomain Is Nothing Then
-                ShowDetailedProgressTrack(ep, MainGroupName, String.Empty, True, False)
+                ShowDetailedProgressTrack(mstrRootFolder, MainGroupName, String.Empty, True, False)
                 Dim strEntAttributes() As String = {"name", "displayname"}
                 objSearcher = New DirectorySearcher(objDomain, strSearchFilter)
                 ' SizeLimit 0 leaves the count to the server limit. PageSize 999 turns on paged
@@ -324,7 +324,7 @@ Partial Public Class BuiltinReports
                     Next
                     ' The flag is read after each search result, so a stop takes effect between
                     ' results.
-                    If fsTfN Then
+                    If mblnStopRequested Then
                         Exit For
                     End If
 

@@ -301,7 +301,7 @@ Partial Public Class BuiltinReports
             DatabaseName = "NTFSSASV.ark"
             For i = 0 To varShareFoldersList.GetUpperBound(0) - 1
                 ' The stop flag is checked before each share, so a stop ends all remaining shares.
-                If fsTfN Then Exit For
+                If mblnStopRequested Then Exit For
                 strCurrentObj = GetServerNameFromUNCPath(varShareFoldersList(i))
                 ' These shared settings are replaced for every share before it is scanned. Every
                 ' array here is read with the same index and needs an entry for each share.
@@ -340,7 +340,7 @@ Partial Public Class BuiltinReports
         objMemberShipCol = Nothing
         boolDomainCheck = False
         Try
-            ep = ShareFolder
+            mstrRootFolder = ShareFolder
 
             If Not String.IsNullOrEmpty(AssignedDomainName) Then
                 ' AssignedDomainName is compared before it is overwritten below. A share in the
@@ -361,8 +361,8 @@ Partial Public Class BuiltinReports
                     WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "GetVulnerabilitiesSubFolderForDifferentPermissionsFromParentFolder")
                 End If
             End If
-            ShowDetailedProgressTrack(ep, ep, "", False, False)
-            GetFolderObjectDifferentPermissionsFromParentFolder(strSearchContainerPath, ep, blnHideIdenticalPermissons, strDomain)
+            ShowDetailedProgressTrack(mstrRootFolder, mstrRootFolder, "", False, False)
+            GetFolderObjectDifferentPermissionsFromParentFolder(strSearchContainerPath, mstrRootFolder, blnHideIdenticalPermissons, strDomain)
 
             'Check whether subfolder are wanted and recurse if necessary.
             If IncludeFile Then
@@ -371,19 +371,19 @@ Partial Public Class BuiltinReports
                 ' are tried in the order Upto, Onlyon, After, Leaf, and only the first one set is
                 ' used.
                 If blnSubFolder And lngSubFolderlevel = 0 And Not IncludeLeaf Then
-                    TraverseDirectoryWithFileForVulnerabilities(blnSubFolder, ep, strSubDirs)
+                    TraverseDirectoryWithFileForVulnerabilities(blnSubFolder, mstrRootFolder, strSubDirs)
                     For Each strSubDir In strSubDirs
-                        ' Any non-blank text in Tboj4Z stops the scan, checked only between
-                        ' folders. fsTfN is set so the loop over shares stops as well.
-                        If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) = True Then
-                            fsTfN = True
+                        ' Any non-blank text in CancelTextBox stops the scan, checked only between
+                        ' folders. mblnStopRequested is set so the loop over shares stops as well.
+                        If CancelTextBox IsNot Nothing AndAlso Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) = True Then
+                            mblnStopRequested = True
                             Exit Sub
                         End If
-                        ShowDetailedProgressTrack(ep, strSubDir, "", False, False)
+                        ShowDetailedProgressTrack(mstrRootFolder, strSubDir, "", False, False)
                         ' String.Equals is ordinal and case-sensitive. The root, already scanned
                         ' before the loop, is skipped only when the traversal returns it spelled
-                        ' exactly as ep.
-                        If Not String.Equals(strSubDir, ep) Then
+                        ' exactly as mstrRootFolder.
+                        If Not String.Equals(strSubDir, mstrRootFolder) Then
                             GetFolderObjectDifferentPermissionsFromParentFolder(strSearchContainerPath, strSubDir, blnHideIdenticalPermissons, strDomain)
                         End If
                     Next
@@ -398,12 +398,12 @@ Partial Public Class BuiltinReports
                         ProcessSVFolderLeafNLevels(ShareFolder, strSubDirs)
                     End If
                     For Each strSubDir1 In strSubDirs
-                        If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) = True Then
-                            fsTfN = True
+                        If CancelTextBox IsNot Nothing AndAlso Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) = True Then
+                            mblnStopRequested = True
                             Exit Sub
                         End If
-                        ShowDetailedProgressTrack(ep, strSubDir1, "", False, False)
-                        If Not String.Equals(strSubDir1, ep) Then
+                        ShowDetailedProgressTrack(mstrRootFolder, strSubDir1, "", False, False)
+                        If Not String.Equals(strSubDir1, mstrRootFolder) Then
                             GetFolderObjectDifferentPermissionsFromParentFolder(strSearchContainerPath, strSubDir1, blnHideIdenticalPermissons, strDomain)
                         End If
                     Next
@@ -411,15 +411,15 @@ Partial Public Class BuiltinReports
 
             Else
                 If blnSubFolder And lngSubFolderlevel = 0 And Not IncludeLeaf Then
-                    TraverseDirectoryForVulnerabilities(blnSubFolder, ep, strSubDirs)
+                    TraverseDirectoryForVulnerabilities(blnSubFolder, mstrRootFolder, strSubDirs)
 
                     For Each strSubDir In strSubDirs
-                        If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) = True Then
-                            fsTfN = True
+                        If CancelTextBox IsNot Nothing AndAlso Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) = True Then
+                            mblnStopRequested = True
                             Exit Sub
                         End If
-                        ShowDetailedProgressTrack(ep, strSubDir, "", False, False)
-                        If Not String.Equals(strSubDir, ep) Then
+                        ShowDetailedProgressTrack(mstrRootFolder, strSubDir, "", False, False)
+                        If Not String.Equals(strSubDir, mstrRootFolder) Then
                             GetFolderObjectDifferentPermissionsFromParentFolder(strSearchContainerPath, strSubDir, blnHideIdenticalPermissons, strDomain)
                         End If
                     Next
@@ -434,12 +434,12 @@ Partial Public Class BuiltinReports
                         ProcessSVFolderLeafNLevels(ShareFolder, strSubDirs)
                     End If
                     For Each strSubDir1 In strSubDirs
-                        If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) = True Then
-                            fsTfN = True
+                        If CancelTextBox IsNot Nothing AndAlso Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) = True Then
+                            mblnStopRequested = True
                             Exit Sub
                         End If
-                        ShowDetailedProgressTrack(ep, strSubDir1, "", False, False)
-                        If Not String.Equals(strSubDir1, ep) Then
+                        ShowDetailedProgressTrack(mstrRootFolder, strSubDir1, "", False, False)
+                        If Not String.Equals(strSubDir1, mstrRootFolder) Then
                             GetFolderObjectDifferentPermissionsFromParentFolder(strSearchContainerPath, strSubDir1, blnHideIdenticalPermissons, strDomain)
                         End If
                     Next

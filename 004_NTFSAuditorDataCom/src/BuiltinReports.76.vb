@@ -76,9 +76,9 @@ Partial Public Class BuiltinReports
             ' below only logs it, so such a folder produces no rows.
             folderSecurity = System.IO.Directory.GetAccessControl(folderPath)
 
-            ' This only ever sets fsTfN to True; nothing in this method sets it back to False.
-            If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) Then
-                fsTfN = True
+            ' This only ever sets mblnStopRequested to True; nothing in this method sets it back to False.
+            If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim) Then
+                mblnStopRequested = True
             End If
 
             jo(folderPath, permissionText)

@@ -448,7 +448,7 @@ Partial Public Class BuiltinReports
             ' found, so callers must reset or trim strtraversedpath between checks.
             strtraversedpath = strtraversedpath & strGroupName4IF
 
-            If fsTfN = False Then
+            If mblnStopRequested = False Then
 
                 ' Guest accounts skip both the local-group and domain-group lookups below.
                 If Not IsGuestAccount(strUserPath) Then
@@ -525,7 +525,7 @@ Partial Public Class BuiltinReports
         GetMembershipForLocalGroups = False
         Dim TempGrouppath As String = String.Empty
         Try
-            If fsTfN = False Then
+            If mblnStopRequested = False Then
 
                 TempGrouppath = GroupPath
 
@@ -663,7 +663,7 @@ Partial Public Class BuiltinReports
         ' continues with the next one, and the function returns whatever blnCheckNestedGroup holds
         ' at the end.
         On Error Resume Next
-        If fsTfN = False Then
+        If mblnStopRequested = False Then
 
             If IsLocalGroup(strDomainName, strServerName, strGroupLocalGroups) = False Then
                 deLocalGroup = New System.DirectoryServices.DirectoryEntry(tmppath & strServerName & "/" & strGroupLocalGroups)

@@ -47,7 +47,7 @@ Partial Public Class BuiltinReports
 
 
             Call GetUserADsPath(GroupPath1, strGroupPath, objDCDetails.DomainName, objDCDetails.DCName, objDCDetails.UserName, objDCDetails.Password, blnHasRights)
-            If Not fsTfN AndAlso Not String.IsNullOrEmpty(strGroupPath) Then
+            If Not mblnStopRequested AndAlso Not String.IsNullOrEmpty(strGroupPath) Then
                 Call GetUserADsPath(userpath, strUserPath, objDCDetails.DomainName, objDCDetails.DCName, objDCDetails.UserName, objDCDetails.Password, blnHasRights)
                 If (Not String.IsNullOrEmpty(strUserPath)) Then
                     GetGroupTokenFrompath(strGroupPath, blnHasRights, objDCDetails.UserName, objDCDetails.Password, lngGroupToken)
@@ -200,7 +200,7 @@ Partial Public Class BuiltinReports
                 WriteToLog(0, "Looping detected in path:" & Space(1) & Paths & Space(1) & "while traversing group membership for" & Space(1) & strUserpath, "Built-in Reports", "FilterOnlyGroupsFromGivenGroup")
                 Return blnIsMember
             End If
-            If Not fsTfN Then
+            If Not mblnStopRequested Then
                 If blnHasRights Then
                     objDirEntry = New DirectoryEntry(strGroupPath)
                 Else

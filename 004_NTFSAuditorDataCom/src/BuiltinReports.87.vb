@@ -7,8 +7,8 @@ Partial Public Class BuiltinReports
 #Region " SubfolderPermissions Reports "
 
     Private Async Function ProcessAuditFileUptoLevel(ByVal iLevel As Long, ByVal MaxLevel As Long, ByVal RootFolderName As String, ByVal ServerName As String, ByVal DomainName As String, ByVal RunAsDomain As String) As Task
-        If String.IsNullOrEmpty(Tboj4Z.Text.Trim()) = False Then
-            fsTfN = True
+        If String.IsNullOrEmpty(CancelTextBox.Text.Trim()) = False Then
+            mblnStopRequested = True
             Exit Function
         End If
 
@@ -29,16 +29,16 @@ Partial Public Class BuiltinReports
             If strFiles IsNot Nothing Then
                 For Each Folder In strFiles
                     strFile = Folder
-                    If String.IsNullOrEmpty(Tboj4Z.Text.Trim()) = False Then
-                        fsTfN = True
+                    If String.IsNullOrEmpty(CancelTextBox.Text.Trim()) = False Then
+                        mblnStopRequested = True
                     End If
-                    ' Once fsTfN is set, the remaining files are skipped. Nothing in this file
+                    ' Once mblnStopRequested is set, the remaining files are skipped. Nothing in this file
                     ' clears it.
-                    If String.IsNullOrEmpty(strFile) OrElse fsTfN = True Then
+                    If String.IsNullOrEmpty(strFile) OrElse mblnStopRequested = True Then
                         Continue For
 
                     End If
-                    ShowDetailedProgressTrack(ep, strFile, "", False, False)
+                    ShowDetailedProgressTrack(mstrRootFolder, strFile, "", False, False)
                     Await mr(ServerName, AssignedDomainName, strFile, DomainName)
 
                 Next
@@ -58,9 +58,9 @@ Partial Public Class BuiltinReports
                 Folderslist = strFolders
                 For Each Folder In Folderslist
                     strFolder = Folder
-                    If Not Tboj4Z Is Nothing Then
-                        If Tboj4Z.Text <> "" Then
-                            fsTfN = True
+                    If Not CancelTextBox Is Nothing Then
+                        If CancelTextBox.Text <> "" Then
+                            mblnStopRequested = True
                         End If
                     End If
                     If strFolder = "" Then
@@ -96,13 +96,13 @@ Partial Public Class BuiltinReports
                         End If
                     End If
 
-                    ' Continue For keeps looping once fsTfN is set, but every remaining folder is
+                    ' Continue For keeps looping once mblnStopRequested is set, but every remaining folder is
                     ' skipped. The same check in ProcessDirectoryForPowerSearchReports uses Exit
                     ' For instead.
-                    If fsTfN = True Then
+                    If mblnStopRequested = True Then
                         Continue For
                     End If
-                    ShowDetailedProgressTrack(ep, strFolder, "", False, False)
+                    ShowDetailedProgressTrack(mstrRootFolder, strFolder, "", False, False)
 
 
                     ' The folder is reported before its children are walked, so output is in
@@ -122,29 +122,29 @@ NextFolder:
 
     Private Async Function SearchSubFolderPermissions(ByVal FolderPath As String, ByVal ServerName As String, ByVal DomainName As String, ByVal blnIncludeSubFolders As Boolean, ByVal lngOpID As Long, ByVal lngLevelNumber As Long) As Task
         Try
-            ep = FolderPath
-            ' ep is assigned first because every il call during the walk passes it as the root.
-            ShowDetailedProgressTrack(ep, ep, "", False, False)
-            FYB8gZ(lngOpID, ep, ServerName)
+            mstrRootFolder = FolderPath
+            ' mstrRootFolder is assigned first because every il call during the walk passes it as the root.
+            ShowDetailedProgressTrack(mstrRootFolder, mstrRootFolder, "", False, False)
+            FYB8gZ(lngOpID, mstrRootFolder, ServerName)
             kj()
 
             ' At level 0 without IncludeLeaf, a full walk runs only when blnIncludeSubFolders is
             ' set. Otherwise only the root itself is handled before PowerSearchDetails.
             If blnIncludeSubFolders And lngLevelNumber = 0L And IncludeLeaf = False Then
-                Await ProcessDirectoryForPowerSearchReports(blnIncludeSubFolders, ep, lngOpID, ServerName, DomainName, False)
+                Await ProcessDirectoryForPowerSearchReports(blnIncludeSubFolders, mstrRootFolder, lngOpID, ServerName, DomainName, False)
             Else
                 If lngLevelNumber <> 0L Or IncludeLeaf = True Then
                     ' Only the first set flag counts: IncludeUpto, then IncludeOnlyon, then
                     ' IncludeAfter. IncludeLeaf is used only when the other three are False.
                     If IncludeUpto = True Then
-                        Await ProcessFoldersUptoLevelForPowerSearch(0L, lngLevelNumber, blnIncludeSubFolders, ep, lngOpID, ServerName, DomainName, False)
+                        Await ProcessFoldersUptoLevelForPowerSearch(0L, lngLevelNumber, blnIncludeSubFolders, mstrRootFolder, lngOpID, ServerName, DomainName, False)
                     ElseIf IncludeOnlyon = True Then
-                        Await ProcessFoldersOnlyLevelForPowerSearch(0L, lngLevelNumber, blnIncludeSubFolders, ep, lngOpID, ServerName, DomainName, False)
+                        Await ProcessFoldersOnlyLevelForPowerSearch(0L, lngLevelNumber, blnIncludeSubFolders, mstrRootFolder, lngOpID, ServerName, DomainName, False)
                     ElseIf IncludeAfter = True Then
-                        Await ProcessFoldersAfterLevelForPowerSearch(0L, lngLevelNumber, blnIncludeSubFolders, ep, lngOpID, ServerName, DomainName, False)
+                        Await ProcessFoldersAfterLevelForPowerSearch(0L, lngLevelNumber, blnIncludeSubFolders, mstrRootFolder, lngOpID, ServerName, DomainName, False)
                     Else
                         If IncludeLeaf = True Then
-                            Await ProcessFoldersLeafLevelForPowerSearch(0L, lngLevelNumber, blnIncludeSubFolders, ep, lngOpID, ServerName, DomainName, False)
+                            Await ProcessFoldersLeafLevelForPowerSearch(0L, lngLevelNumber, blnIncludeSubFolders, mstrRootFolder, lngOpID, ServerName, DomainName, False)
                         End If
                     End If
                 End If
@@ -184,8 +184,8 @@ NextFolder:
     ''' top folder's files are read.
     ''' </summary>
     Private Async Function ProcessDirectoryForPowerSearchReports(ByVal blnIncludeSubFolders As Boolean, ByVal FolderPath As String, ByVal lngOpID As Long, ByVal ServerName As String, ByVal DomainName As String, ByVal PowerSearch As Boolean) As Task
-        If Not Tboj4Z Is Nothing AndAlso String.IsNullOrEmpty(Tboj4Z.Text.Trim()) = False Then
-            fsTfN = True
+        If Not CancelTextBox Is Nothing AndAlso String.IsNullOrEmpty(CancelTextBox.Text.Trim()) = False Then
+            mblnStopRequested = True
             Exit Function
         End If
 
@@ -202,12 +202,12 @@ NextFolder:
                     strFlist = strFiles
                     For Each Folder In strFlist
                         strFile = Folder
-                        If String.IsNullOrEmpty(Tboj4Z.Text.Trim()) = False Then
-                            fsTfN = True
+                        If String.IsNullOrEmpty(CancelTextBox.Text.Trim()) = False Then
+                            mblnStopRequested = True
                         End If
-                        If String.IsNullOrEmpty(strFile) = False AndAlso fsTfN = False Then
+                        If String.IsNullOrEmpty(strFile) = False AndAlso mblnStopRequested = False Then
 
-                            ShowDetailedProgressTrack(ep, strFile, "", False, False)
+                            ShowDetailedProgressTrack(mstrRootFolder, strFile, "", False, False)
 
 
                             Await ku(lngOpID, DomainName, strFile, ServerName)
@@ -225,7 +225,7 @@ NextFolder:
                     Dim strInputFolder As String = String.Empty
                     Dim strInputRegistry As String = String.Empty
                     Dim strInputFile As String = String.Empty
-                    GetErrorDetailsForSaving(False, ep, FolderPath, strInputFolder, strInputRegistry, strInputFile)
+                    GetErrorDetailsForSaving(False, mstrRootFolder, FolderPath, strInputFolder, strInputRegistry, strInputFile)
                     ' The exception message is appended as " <message> " to each path field so the
                     ' row shows why it failed.
                     StoreFileProperties(MainTable, lngOpID, strInputFolder & " <" & strErrMsg & "> ", strInputFile & " <" & strErrMsg & "> ", TYPE_FILE, FolderPath & " <" & strErrMsg & "> ", "", True)
@@ -275,12 +275,12 @@ NextFolder:
                         End If
                     End If
 
-                    ' Exit For stops listing the remaining sibling folders once fsTfN is set.
-                    If fsTfN = True Then
+                    ' Exit For stops listing the remaining sibling folders once mblnStopRequested is set.
+                    If mblnStopRequested = True Then
                         Exit For
                     Else
 
-                        ShowDetailedProgressTrack(ep, strFolder, "", False, False)
+                        ShowDetailedProgressTrack(mstrRootFolder, strFolder, "", False, False)
 
 
                         If PowerSearch = True Then
@@ -307,7 +307,7 @@ NextFolder:
             Dim strInputFolder As String = String.Empty
             Dim strInputRegistry As String = String.Empty
             Dim strInputFile As String = String.Empty
-            GetErrorDetailsForSaving(False, ep, FolderPath, strInputFolder, strInputRegistry, strInputFile)
+            GetErrorDetailsForSaving(False, mstrRootFolder, FolderPath, strInputFolder, strInputRegistry, strInputFile)
             ' A field of 240 or more characters is cut to 200, and FolderPath to 170, before the
             ' error text is added. For example, a 250-character folder name becomes 200 characters
             ' followed by " <message> ".

@@ -29,11 +29,11 @@ Partial Public Class BuiltinReports
 
             ' This call comes before both Traversal and GetDirectories, so it must stay ahead of
             ' every access to this folder.
-            Call Me.ShowDetailedProgressTrack(Me.ep, _folderpath, String.Empty, False, False)
+            Call Me.ShowDetailedProgressTrack(Me.mstrRootFolder, _folderpath, String.Empty, False, False)
 
             ' The root folder itself is never passed to Traversal. Only folders below it produce
             ' permission rows.
-            If Not String.Equals(Me.ep, _folderpath, StringComparison.InvariantCultureIgnoreCase) Then
+            If Not String.Equals(Me.mstrRootFolder, _folderpath, StringComparison.InvariantCultureIgnoreCase) Then
                 Await Me.Traversal(SrNo, _folderpath, ObjNetworkCred, Me.AssignedDomainName)
             End If
 
@@ -45,11 +45,11 @@ Partial Public Class BuiltinReports
             ' this call returns, and the caller's loop then carries on with the next sibling.
             StrArray = Directory.GetDirectories(_folderpath)
 
-            ' Any non-blank text in the stop box counts as a stop request. Setting fsTfN
+            ' Any non-blank text in the stop box counts as a stop request. Setting mblnStopRequested
             ' makes every caller still in its loop return before starting its next child, so the
             ' whole walk unwinds.
-            If Me.Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Me.Tboj4Z.Text.Trim()) Then
-                fsTfN = True
+            If Me.CancelTextBox IsNot Nothing AndAlso Not String.IsNullOrEmpty(Me.CancelTextBox.Text.Trim()) Then
+                mblnStopRequested = True
                 Exit Function
             End If
 
@@ -91,7 +91,7 @@ Partial Public Class BuiltinReports
 
                     ' The flag is checked again here because a nested call may have set it while
                     ' handling an earlier sibling.
-                    If fsTfN Then
+                    If mblnStopRequested Then
 
                         Exit Function
 
@@ -124,7 +124,7 @@ Partial Public Class BuiltinReports
                         ErroDetails = String.Empty
                         ExcelErrdetail = String.Empty
                         HtmlErrDetail = String.Empty
-                        GetErrorDetailsForSaving(False, ep, Str, ErroDetails, ExcelErrdetail, HtmlErrDetail)
+                        GetErrorDetailsForSaving(False, mstrRootFolder, Str, ErroDetails, ExcelErrdetail, HtmlErrDetail)
 
                         ' Shortening only runs when BackEndDatabase compares equal both to Access
                         ' and to Nothing.
@@ -191,7 +191,7 @@ ContinueLabel:
                 ErroDetails = String.Empty
                 ExcelErrdetail = String.Empty
                 HtmlErrDetail = String.Empty
-                GetErrorDetailsForSaving(False, ep, _folderpath, ErroDetails, ExcelErrdetail, HtmlErrDetail)
+                GetErrorDetailsForSaving(False, mstrRootFolder, _folderpath, ErroDetails, ExcelErrdetail, HtmlErrDetail)
 
                 ' Same rules as in the loop: the long-path message is shortened, details of 240
                 ' characters or more are cut to 200, and a path of 240 or more is cut to 170.
@@ -248,9 +248,9 @@ ContinueLabel:
             ' listed without this call.
             If level = CurrentLevel Then
 
-                Call Me.ShowDetailedProgressTrack(Me.ep, _folderpath, String.Empty, False, False)
+                Call Me.ShowDetailedProgressTrack(Me.mstrRootFolder, _folderpath, String.Empty, False, False)
 
-                If Not String.Equals(Me.ep, _folderpath, StringComparison.InvariantCultureIgnoreCase) Then
+                If Not String.Equals(Me.mstrRootFolder, _folderpath, StringComparison.InvariantCultureIgnoreCase) Then
                     Await Me.Traversal(SrNo, _folderpath, ObjNetworkCred, Me.AssignedDomainName)
                 End If
 
@@ -263,8 +263,8 @@ ContinueLabel:
 
             ' The stop request works as in TraverseDirectoryUptoLevel: a non-blank stop box sets
             ' the flag, and every caller returns before its next child.
-            If Me.Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Me.Tboj4Z.Text.Trim()) Then
-                fsTfN = True
+            If Me.CancelTextBox IsNot Nothing AndAlso Not String.IsNullOrEmpty(Me.CancelTextBox.Text.Trim()) Then
+                mblnStopRequested = True
                 Exit Function
             End If
 
@@ -298,7 +298,7 @@ ContinueLabel:
                         End If
                     End If
 
-                    If fsTfN Then
+                    If mblnStopRequested Then
 
                         Exit Function
 
@@ -329,7 +329,7 @@ ContinueLabel:
                         ErroDetails = String.Empty
                         ExcelErrdetail = String.Empty
                         HtmlErrDetail = String.Empty
-                        GetErrorDetailsForSaving(False, ep, Str, ErroDetails, ExcelErrdetail, HtmlErrDetail)
+                        GetErrorDetailsForSaving(False, mstrRootFolder, Str, ErroDetails, ExcelErrdetail, HtmlErrDetail)
 
                         If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess AndAlso ADConnectionManager.BackEndDatabase = Nothing Then
                             If ErrorString = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
@@ -381,7 +381,7 @@ ContinueLabel:
                 ErroDetails = String.Empty
                 ExcelErrdetail = String.Empty
                 HtmlErrDetail = String.Empty
-                GetErrorDetailsForSaving(False, ep, _folderpath, ErroDetails, ExcelErrdetail, HtmlErrDetail)
+                GetErrorDetailsForSaving(False, mstrRootFolder, _folderpath, ErroDetails, ExcelErrdetail, HtmlErrDetail)
 
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess AndAlso ADConnectionManager.BackEndDatabase = Nothing Then
                     If ErrorString = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
@@ -432,9 +432,9 @@ ContinueLabel:
 
                 ' Impersonation only happens for audited folders. GetDirectories at depths up to
                 ' CurrentLevel runs without this call.
-                Call Me.ShowDetailedProgressTrack(Me.ep, _folderpath, String.Empty, False, False)
+                Call Me.ShowDetailedProgressTrack(Me.mstrRootFolder, _folderpath, String.Empty, False, False)
 
-                If Not String.Equals(Me.ep, _folderpath, StringComparison.InvariantCultureIgnoreCase) Then
+                If Not String.Equals(Me.mstrRootFolder, _folderpath, StringComparison.InvariantCultureIgnoreCase) Then
                     Await Me.Traversal(SrNo, _folderpath, ObjNetworkCred, Me.AssignedDomainName)
                 End If
 
@@ -447,8 +447,8 @@ ContinueLabel:
             ' Every level is listed, even those not audited, so the audited depth can be reached.
             StrArray = Directory.GetDirectories(_folderpath)
 
-            If Me.Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Me.Tboj4Z.Text.Trim()) Then
-                fsTfN = True
+            If Me.CancelTextBox IsNot Nothing AndAlso Not String.IsNullOrEmpty(Me.CancelTextBox.Text.Trim()) Then
+                mblnStopRequested = True
                 Exit Function
             End If
 
@@ -483,7 +483,7 @@ ContinueLabel:
                         End If
                     End If
 
-                    If fsTfN Then
+                    If mblnStopRequested Then
 
                         Exit Function
 
@@ -514,7 +514,7 @@ ContinueLabel:
                         ErroDetails = String.Empty
                         ExcelErrdetail = String.Empty
                         HtmlErrDetail = String.Empty
-                        GetErrorDetailsForSaving(False, ep, Str, ErroDetails, ExcelErrdetail, HtmlErrDetail)
+                        GetErrorDetailsForSaving(False, mstrRootFolder, Str, ErroDetails, ExcelErrdetail, HtmlErrDetail)
 
                         If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess AndAlso ADConnectionManager.BackEndDatabase = Nothing Then
                             If ErrorString = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
@@ -565,7 +565,7 @@ ContinueLabel:
                 ErroDetails = String.Empty
                 ExcelErrdetail = String.Empty
                 HtmlErrDetail = String.Empty
-                GetErrorDetailsForSaving(False, ep, _folderpath, ErroDetails, ExcelErrdetail, HtmlErrDetail)
+                GetErrorDetailsForSaving(False, mstrRootFolder, _folderpath, ErroDetails, ExcelErrdetail, HtmlErrDetail)
 
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess AndAlso ADConnectionManager.BackEndDatabase = Nothing Then
                     If ErrorString = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then

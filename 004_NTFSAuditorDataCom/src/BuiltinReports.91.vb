@@ -15,20 +15,20 @@ Partial Public Class BuiltinReports
             ' A folder with no subfolders is a leaf. Only leaves are sent for permission
             ' processing in this mode.
             If dir.Count = 0 Then
-                ShowDetailedProgressTrack(ep, strFolderPath, String.Empty, False, False)
+                ShowDetailedProgressTrack(mstrRootFolder, strFolderPath, String.Empty, False, False)
                 ' The root is not queued because GetListedSubFilePermissions adds root
                 ' permissions itself before any traversal starts. The leaf is queued with
                 ' AssignedDomainName, not strDomainName.
-                If Not String.Equals(ep, strFolderPath, StringComparison.InvariantCultureIgnoreCase) Then
+                If Not String.Equals(mstrRootFolder, strFolderPath, StringComparison.InvariantCultureIgnoreCase) Then
                     Await Traversal(strServerName, strFolderPath, blnHidePerm, AssignedDomainName)
                 End If
             End If
             ' Search text stops the descent here, after this folder's own leaf check.
-            ' fsTfN stays set, so the loops in the calling levels also exit at their
+            ' mblnStopRequested stays set, so the loops in the calling levels also exit at their
             ' next subfolder.
-            If Not Tboj4Z Is Nothing Then
-                If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-                    fsTfN = True
+            If Not CancelTextBox Is Nothing Then
+                If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+                    mblnStopRequested = True
                     Return
                 End If
             End If
@@ -66,7 +66,7 @@ Partial Public Class BuiltinReports
                             End If
                         End If
 
-                        If Not fsTfN Then
+                        If Not mblnStopRequested Then
 
                             Await TraverseDirectoryLeafNodeLevelBR(lngCurrentLevel + 1, s1, strServerName, blnHidePerm, strDomainName)
                         Else
@@ -89,7 +89,7 @@ Partial Public Class BuiltinReports
                             Dim strExceptionSourceName As String = String.Empty
 
 
-                            GetErrorDetailsForSaving(False, ep, s1, strFullExceptionMessage, strMessage, strExceptionSourceName)
+                            GetErrorDetailsForSaving(False, mstrRootFolder, s1, strFullExceptionMessage, strMessage, strExceptionSourceName)
                             'If Connection string is Access then
                             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess AndAlso ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                 ' Only this exact long-path message is shortened, to its first
@@ -133,7 +133,7 @@ NextRecord:
                 Dim strMessage As String = String.Empty
                 Dim strExceptionSourceName As String = String.Empty
 
-                GetErrorDetailsForSaving(False, ep, strFolderPath, strFullExceptionMessage, strMessage, strExceptionSourceName)
+                GetErrorDetailsForSaving(False, mstrRootFolder, strFolderPath, strFullExceptionMessage, strMessage, strExceptionSourceName)
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess AndAlso ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If (strErrorDescription = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters.") Then
                         strErrorDescription = "The specified path, file name, or both are too long."
@@ -215,7 +215,7 @@ NextRecord:
         Dim strDCServerpassword As String = ""
         Dim bIsHasRights As Boolean = False
         Try
-            ep = strFolderPath
+            mstrRootFolder = strFolderPath
             ' The domain controller is looked up only when the domain differs from the
             ' previous folder's domain. AssignedDomainName is overwritten on the next line, so
             ' the comparison has to come first.
@@ -233,8 +233,8 @@ NextRecord:
                     gf.Add(strDomainName.ToUpper(), New DomainDCInfo With {.DCName = strDCServerName, .DomainName = strDomainName, .UserName = strDCServerUserName, .Password = strDCServerpassword, .IsHasRights = bIsHasRights})
                 End If
             End If
-            ShowDetailedProgressTrack(ep, ep, "", False, False)
-            GetFileObjectPermission(strServerName, ep, blnHidePerm, strDomainName)
+            ShowDetailedProgressTrack(mstrRootFolder, mstrRootFolder, "", False, False)
+            GetFileObjectPermission(strServerName, mstrRootFolder, blnHidePerm, strDomainName)
             ' The blocks must exist before any traversal, because leaf folders are sent into
             ' the first block as they are found.
             CreateDataflowBlocks()
@@ -243,33 +243,33 @@ NextRecord:
             ' reported. A nonzero level count selects a level mode even when
             ' blnIncludeSubFolders is False.
             If blnIncludeSubFolders And lngNumSubFolderLevels = 0 And Not IncludeLeaf Then
-                Await TraverseDirectoryWithFile(ep, strServerName, blnHidePerm, strDomainName)
+                Await TraverseDirectoryWithFile(mstrRootFolder, strServerName, blnHidePerm, strDomainName)
             ElseIf Not lngNumSubFolderLevels = 0 Or IncludeLeaf Then
                 ' Only one mode runs, in this priority: up to, only on, after, then leaf.
                 ' Report210 uses the owner variants of each.
                 If IncludeUpto Then
                     If ReportName = "Report210" Then
-                        Await TraverseDirectoryForOwnerUptoLevels(0, ep, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
+                        Await TraverseDirectoryForOwnerUptoLevels(0, mstrRootFolder, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
                     Else
-                        Await TraverseDirectoryWithFileUptoLevels(0, ep, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
+                        Await TraverseDirectoryWithFileUptoLevels(0, mstrRootFolder, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
                     End If
                 ElseIf IncludeOnlyon Then
                     If ReportName = "Report210" Then
-                        Await TraverseDirectoryForOwnerOnlyLevels(0, ep, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
+                        Await TraverseDirectoryForOwnerOnlyLevels(0, mstrRootFolder, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
                     Else
-                        Await TraverseDirectoryWithFileOnlyLevels(0, ep, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
+                        Await TraverseDirectoryWithFileOnlyLevels(0, mstrRootFolder, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
                     End If
                 ElseIf IncludeAfter Then
                     If ReportName = "Report210" Then
-                        Await TraverseDirectoryForOwnerAfterLevels(0, ep, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
+                        Await TraverseDirectoryForOwnerAfterLevels(0, mstrRootFolder, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
                     Else
-                        Await TraverseDirectoryWithFileAfterLevels(0, ep, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
+                        Await TraverseDirectoryWithFileAfterLevels(0, mstrRootFolder, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
                     End If
                 ElseIf IncludeLeaf Then
                     If ReportName = "Report210" Then
-                        Await TraverseDirectoryForOwnerLeafLevels(0, ep, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
+                        Await TraverseDirectoryForOwnerLeafLevels(0, mstrRootFolder, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
                     Else
-                        Await TraverseDirectoryWithFileLeafLevels(0, ep, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
+                        Await TraverseDirectoryWithFileLeafLevels(0, mstrRootFolder, strServerName, blnHidePerm, strDomainName, lngNumSubFolderLevels)
                     End If
                 End If
             End If

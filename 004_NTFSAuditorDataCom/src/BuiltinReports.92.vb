@@ -21,8 +21,8 @@ Partial Public Class BuiltinReports
                                           ByVal Reportname As String, _
                                           ByVal ExportType As Boolean, 
                                           ByVal bw As String) As Task
-        If Not String.IsNullOrEmpty((Tboj4Z.Text.Trim)) Then
-            Me.fsTfN = True
+        If Not String.IsNullOrEmpty((CancelTextBox.Text.Trim)) Then
+            Me.mblnStopRequested = True
             Exit Function
         End If
         ' The file step is skipped only when nqShBZ is "Report210" and fn is False. Subfolders
@@ -35,14 +35,14 @@ Partial Public Class BuiltinReports
                 If fileobjectSumColl IsNot Nothing Then
                     For Each fileObj In fileobjectSumColl
 
-                        ' Once Tboj4Z holds non-blank text, fsTfN stays set and every remaining
+                        ' Once CancelTextBox holds non-blank text, mblnStopRequested stays set and every remaining
                         ' file in this folder is passed over without processing.
-                        If Not String.IsNullOrEmpty((Tboj4Z.Text.Trim)) Then
-                            Me.fsTfN = True
+                        If Not String.IsNullOrEmpty((CancelTextBox.Text.Trim)) Then
+                            Me.mblnStopRequested = True
                         End If
                         If Not String.IsNullOrEmpty(fileObj) Then
-                            If Not Me.fsTfN Then
-                                ShowDetailedProgressTrack(ep, fileObj, "", False, False)
+                            If Not Me.mblnStopRequested Then
+                                ShowDetailedProgressTrack(mstrRootFolder, fileObj, "", False, False)
                                 Await Traversal(Reportname, fileObj, ExportType, bw)
                             End If
                         End If
@@ -60,9 +60,9 @@ Partial Public Class BuiltinReports
             Dim directorySumColl As String() = Directory.GetDirectories(path)
             If directorySumColl IsNot Nothing Then
                 For Each folderObj As String In directorySumColl
-                    If Tboj4Z IsNot Nothing Then
-                        If Not String.IsNullOrEmpty(Tboj4Z.Text) Then
-                            Me.fsTfN = True
+                    If CancelTextBox IsNot Nothing Then
+                        If Not String.IsNullOrEmpty(CancelTextBox.Text) Then
+                            Me.mblnStopRequested = True
                         End If
 
                     End If
@@ -97,15 +97,15 @@ Partial Public Class BuiltinReports
                                 Next
                             End If
                         End If
-                        ' The name filters run before this check, so after fsTfN is set each
+                        ' The name filters run before this check, so after mblnStopRequested is set each
                         ' remaining folder is still compared, then passed over.
-                        If Me.fsTfN Then
+                        If Me.mblnStopRequested Then
                             Continue For
                         End If
 
                         ' The folder is processed before recursing, so its own entry comes ahead
                         ' of anything found beneath it.
-                        ShowDetailedProgressTrack(ep, folderObj, "", False, False)
+                        ShowDetailedProgressTrack(mstrRootFolder, folderObj, "", False, False)
 
                         Await Traversal(Reportname, folderObj, ExportType, bw)
 
@@ -132,7 +132,7 @@ NextFolder:
                 Dim ErrorFolder As String = String.Empty
                 Dim ErrorFile As String = String.Empty
                 Dim ErrorProperty As String = String.Empty
-                GetErrorDetailsForSaving(False, ep, path, ErrorFolder, ErrorFile, ErrorProperty)
+                GetErrorDetailsForSaving(False, mstrRootFolder, path, ErrorFolder, ErrorFile, ErrorProperty)
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' For the Access back end, the long-path message is cut to its first sentence
                     ' before being stored.
@@ -171,8 +171,8 @@ NextFolder:
     ''' </summary>
     Private Async Function TraverseDirectoryWithFileUptoLevels(ByVal TotalSubLevels As Long, ByVal Path As String, ByVal ReportName As String, ByVal ExportType As Boolean, ByVal bw As String, ByVal levels As Long) As Task
 
-        If Not String.IsNullOrEmpty((Tboj4Z.Text.Trim)) Then
-            Me.fsTfN = True
+        If Not String.IsNullOrEmpty((CancelTextBox.Text.Trim)) Then
+            Me.mblnStopRequested = True
             Exit Function
         End If
         ' For example, with levels = 2 a call at TotalSubLevels 3 returns at once. The folder at
@@ -190,12 +190,12 @@ NextFolder:
                 Dim JFolder As String = String.Empty
                 If FileobjectSumColl IsNot Nothing Then
                     For Each JFolder In FileobjectSumColl
-                        If Not String.IsNullOrEmpty((Tboj4Z.Text.Trim)) Then
-                            Me.fsTfN = True
+                        If Not String.IsNullOrEmpty((CancelTextBox.Text.Trim)) Then
+                            Me.mblnStopRequested = True
                         End If
                         If Not String.IsNullOrEmpty(JFolder) Then
-                            If Not Me.fsTfN Then
-                                ShowDetailedProgressTrack(ep, JFolder, "", False, False)
+                            If Not Me.mblnStopRequested Then
+                                ShowDetailedProgressTrack(mstrRootFolder, JFolder, "", False, False)
                                 Await Traversal(ReportName, JFolder, ExportType, bw)
 
                             End If
@@ -213,9 +213,9 @@ NextFolder:
             Dim DirectorySumColl As String() = Directory.GetDirectories(Path)
             If DirectorySumColl IsNot Nothing Then
                 For Each FolderObj As String In DirectorySumColl
-                    If Tboj4Z IsNot Nothing Then
-                        If Not String.IsNullOrEmpty(Tboj4Z.Text) Then
-                            Me.fsTfN = True
+                    If CancelTextBox IsNot Nothing Then
+                        If Not String.IsNullOrEmpty(CancelTextBox.Text) Then
+                            Me.mblnStopRequested = True
                         End If
 
                     End If
@@ -245,13 +245,13 @@ NextFolder:
                                 Next
                             End If
                         End If
-                        If Me.fsTfN Then
+                        If Me.mblnStopRequested Then
                             Continue For
                         End If
 
                         ' Processed here at the parent's depth, so a folder one level past the
                         ' limit still gets its own entry.
-                        ShowDetailedProgressTrack(ep, FolderObj, "", False, False)
+                        ShowDetailedProgressTrack(mstrRootFolder, FolderObj, "", False, False)
                         Await Traversal(ReportName, FolderObj, ExportType, bw)
 
                         ' Passing TotalSubLevels + 1 is what moves each call toward the early exit
@@ -273,7 +273,7 @@ NextFolder:
                 Dim ErrorFolder As String = String.Empty
                 Dim ErrorFile As String = String.Empty
                 Dim ErrorProperty As String = String.Empty
-                GetErrorDetailsForSaving(False, ep, Path, ErrorFolder, ErrorFile, ErrorProperty)
+                GetErrorDetailsForSaving(False, mstrRootFolder, Path, ErrorFolder, ErrorFile, ErrorProperty)
                 ' Same Access-only shortening as in the unlimited walk. Folder and property text
                 ' of 240 characters or more is cut to 200.
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
@@ -308,8 +308,8 @@ NextFolder:
     ''' </summary>
     Private Async Function TraverseDirectoryWithFileOnlyLevels(ByVal CurrentLevel As Long, ByVal Path As String, ByVal ReportName As String, ByVal ExportType As Boolean, ByVal bw As String, ByVal levels As Long) As Task
 
-        If Not String.IsNullOrEmpty((Tboj4Z.Text.Trim)) Then
-            Me.fsTfN = True
+        If Not String.IsNullOrEmpty((CancelTextBox.Text.Trim)) Then
+            Me.mblnStopRequested = True
             Exit Function
         End If
         If (fn And nqShBZ = "Report210") Or Not (nqShBZ = "Report210") Then
@@ -317,8 +317,8 @@ NextFolder:
                 ' At the matching depth the folder itself is processed before its files. Folders
                 ' above or below Subfolderlevel report nothing.
                 If Subfolderlevel = CurrentLevel Then
-                    If Not Me.fsTfN Then
-                        ShowDetailedProgressTrack(ep, Path, "", False, False)
+                    If Not Me.mblnStopRequested Then
+                        ShowDetailedProgressTrack(mstrRootFolder, Path, "", False, False)
                         Await Traversal(ReportName, Path, ExportType, bw)
                     End If
 
@@ -327,12 +327,12 @@ NextFolder:
                     Dim FileObj As String = String.Empty
                     If FileobjectSumColl IsNot Nothing Then
                         For Each FileObj In FileobjectSumColl
-                            If Not String.IsNullOrEmpty((Tboj4Z.Text.Trim)) Then
-                                Me.fsTfN = True
+                            If Not String.IsNullOrEmpty((CancelTextBox.Text.Trim)) Then
+                                Me.mblnStopRequested = True
                             End If
                             If Not String.IsNullOrEmpty(FileObj) Then
-                                If Not Me.fsTfN Then
-                                    ShowDetailedProgressTrack(ep, FileObj, "", False, False)
+                                If Not Me.mblnStopRequested Then
+                                    ShowDetailedProgressTrack(mstrRootFolder, FileObj, "", False, False)
                                     Await Traversal(ReportName, FileObj, ExportType, bw)
                                 End If
                             End If
@@ -349,9 +349,9 @@ NextFolder:
             Dim DirectorySumColl As String() = Directory.GetDirectories(Path)
             If DirectorySumColl IsNot Nothing Then
                 For Each FolderObj As String In DirectorySumColl
-                    If Tboj4Z IsNot Nothing Then
-                        If Not String.IsNullOrEmpty(Tboj4Z.Text) Then
-                            Me.fsTfN = True
+                    If CancelTextBox IsNot Nothing Then
+                        If Not String.IsNullOrEmpty(CancelTextBox.Text) Then
+                            Me.mblnStopRequested = True
                         End If
 
                     End If
@@ -381,8 +381,8 @@ NextFolder:
                             End If
                         End If
 
-                        ' There is no fsTfN check before this call. Instead, each nested call
-                        ' returns at its own Tboj4Z check.
+                        ' There is no mblnStopRequested check before this call. Instead, each nested call
+                        ' returns at its own CancelTextBox check.
                         Await TraverseDirectoryWithFileOnlyLevels(CurrentLevel + 1, FolderObj, ReportName, ExportType, bw, levels)
 
                     End If
@@ -400,7 +400,7 @@ NextFolder:
                 Dim ErrorFolder As String = String.Empty
                 Dim ErrorFile As String = String.Empty
                 Dim ErrorProperty As String = String.Empty
-                GetErrorDetailsForSaving(False, ep, Path, ErrorFolder, ErrorFile, ErrorProperty)
+                GetErrorDetailsForSaving(False, mstrRootFolder, Path, ErrorFolder, ErrorFile, ErrorProperty)
                 ' Same Access-only shortening as the other two walks, applied before the error row
                 ' is written.
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then

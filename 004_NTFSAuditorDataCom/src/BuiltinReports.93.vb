@@ -12,15 +12,15 @@ Partial Public Class BuiltinReports
     Private Async Function TraverseDirectoryForOwnerOnlyLevels(CurrentLevel As Long, ByVal ParentDirectory As String, targetcomputer As String, sourceFolder As String, currentuser As String, ByVal MaxLevel As Long) As Task
         ' A non-blank stop text ends this call before anything is listed or written. Every
         ' recursive call repeats this check, so a cancel unwinds the whole walk.
-        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-            fsTfN = True
+        If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+            mblnStopRequested = True
             Exit Function
         End If
 
         Try
             If Subfolderlevel = CurrentLevel Then
-                If Not fsTfN Then
-                    Call ShowDetailedProgressTrack(ep, ParentDirectory, "", False, False)
+                If Not mblnStopRequested Then
+                    Call ShowDetailedProgressTrack(mstrRootFolder, ParentDirectory, "", False, False)
                     Await Traversal(targetcomputer, ParentDirectory, sourceFolder, currentuser)
                 End If
                 ' Exit Try leaves only the recording block. The subfolder walk in the second Try
@@ -35,13 +35,13 @@ Partial Public Class BuiltinReports
                 If collection1 IsNot Nothing Then
                     For Each readFile In collection1
                         ' A stop request does not break out of this loop. The remaining files are
-                        ' still iterated but skipped by the fsTfN check.
-                        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-                            fsTfN = True
+                        ' still iterated but skipped by the mblnStopRequested check.
+                        If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+                            mblnStopRequested = True
                         End If
                         If String.IsNullOrEmpty(readFile) = False Then
-                            If Not fsTfN Then
-                                Call ShowDetailedProgressTrack(ep, readFile, "", False, False)
+                            If Not mblnStopRequested Then
+                                Call ShowDetailedProgressTrack(mstrRootFolder, readFile, "", False, False)
                                 Await Traversal(targetcomputer, readFile, sourceFolder, currentuser)
                             End If
                         End If
@@ -62,9 +62,9 @@ Partial Public Class BuiltinReports
                     ' This check does not trim the stop text, unlike the entry check. Setting the
                     ' flag here still suppresses writes in the child call, even if that call's
                     ' entry check lets it through.
-                    If Tboj4Z IsNot Nothing Then
-                        If Not String.IsNullOrEmpty(Tboj4Z.Text) Then
-                            fsTfN = True
+                    If CancelTextBox IsNot Nothing Then
+                        If Not String.IsNullOrEmpty(CancelTextBox.Text) Then
+                            mblnStopRequested = True
                         End If
                     End If
                     If String.IsNullOrEmpty(subDirs) Then
@@ -126,7 +126,7 @@ Partial Public Class BuiltinReports
 
                 ' Fills tpath1, nc and txpath by reference. They start empty, so a value left
                 ' unfilled produces just the error suffix.
-                Call GetErrorDetailsForSaving(False, ep, ParentDirectory, tpath1, nc, txpath)
+                Call GetErrorDetailsForSaving(False, mstrRootFolder, ParentDirectory, tpath1, nc, txpath)
 
                 ' Text is shortened only for the Access back end. Other back ends receive the full
                 ' values.
@@ -168,8 +168,8 @@ Partial Public Class BuiltinReports
     ''' at level 3 and below are written. Shallower levels are walked but not written.
     ''' </summary>
     Private Async Function TraverseDirectoryForOwnerAfterLevels(CurrentLevel As Long, ByVal ParentDirectory As String, targetcomputer As String, sourceFolder As String, currentuser As String, ByVal MaxLevel As Long) As Task
-        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-            fsTfN = True
+        If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+            mblnStopRequested = True
             Exit Function
         End If
 
@@ -179,8 +179,8 @@ Partial Public Class BuiltinReports
                 Exit Try
             End If
 
-            If Not fsTfN Then
-                Call ShowDetailedProgressTrack(ep, ParentDirectory, "", False, False)
+            If Not mblnStopRequested Then
+                Call ShowDetailedProgressTrack(mstrRootFolder, ParentDirectory, "", False, False)
                 Await Traversal(targetcomputer, ParentDirectory, sourceFolder, currentuser)
             End If
             ' Exit Try leaves only the recording block. The subfolder walk below still runs.
@@ -192,12 +192,12 @@ Partial Public Class BuiltinReports
             Dim readFile As String = String.Empty
             If collection1 IsNot Nothing Then
                 For Each readFile In collection1
-                    If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-                        fsTfN = True
+                    If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+                        mblnStopRequested = True
                     End If
                     If String.IsNullOrEmpty(readFile) = False Then
-                        If Not fsTfN Then
-                            Call ShowDetailedProgressTrack(ep, readFile, "", False, False)
+                        If Not mblnStopRequested Then
+                            Call ShowDetailedProgressTrack(mstrRootFolder, readFile, "", False, False)
                             Await Traversal(targetcomputer, readFile, sourceFolder, currentuser)
                         End If
                     End If
@@ -213,9 +213,9 @@ Partial Public Class BuiltinReports
                 Dim subDirs As String = String.Empty
 
                 For Each subDirs In subDirectory1
-                    If Tboj4Z IsNot Nothing Then
-                        If Not String.IsNullOrEmpty(Tboj4Z.Text) Then
-                            fsTfN = True
+                    If CancelTextBox IsNot Nothing Then
+                        If Not String.IsNullOrEmpty(CancelTextBox.Text) Then
+                            mblnStopRequested = True
                         End If
                     End If
                     If String.IsNullOrEmpty(subDirs) Then
@@ -265,7 +265,7 @@ Partial Public Class BuiltinReports
                 Dim nc As String = String.Empty
                 nc = String.Empty
 
-                Call GetErrorDetailsForSaving(False, ep, ParentDirectory, tpath1, nc, txpath)
+                Call GetErrorDetailsForSaving(False, mstrRootFolder, ParentDirectory, tpath1, nc, txpath)
 
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If errorDescription = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
@@ -297,8 +297,8 @@ Partial Public Class BuiltinReports
     ''' their files when fn is set. Non-leaf folders are walked but never written.
     ''' </summary>
     Private Async Function TraverseDirectoryForOwnerLeafLevels(CurrentLevel As Long, ByVal ParentDirectory As String, targetcomputer As String, sourceFolder As String, currentuser As String, ByVal MaxLevel As Long) As Task
-        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-            fsTfN = True
+        If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+            mblnStopRequested = True
             Exit Function
         End If
 
@@ -307,8 +307,8 @@ Partial Public Class BuiltinReports
             ' error is only logged, and the second listing below is still attempted.
             Dim subdirs As String() = Directory.GetDirectories(ParentDirectory)
             If subdirs.Count = 0 Then
-                If Not fsTfN Then
-                    Call ShowDetailedProgressTrack(ep, ParentDirectory, "", False, False)
+                If Not mblnStopRequested Then
+                    Call ShowDetailedProgressTrack(mstrRootFolder, ParentDirectory, "", False, False)
                     Await Traversal(targetcomputer, ParentDirectory, sourceFolder, currentuser)
                 End If
                 If Not fn Then
@@ -320,13 +320,13 @@ Partial Public Class BuiltinReports
                 Dim readFile As String = String.Empty
                 If collection1 IsNot Nothing Then
                     For Each readFile In collection1
-                        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim()) Then
-                            fsTfN = True
+                        If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
+                            mblnStopRequested = True
                         End If
                         If subdirs.Count = 0 Then
                             If String.IsNullOrEmpty(readFile) = False Then
-                                If Not fsTfN Then
-                                    Call ShowDetailedProgressTrack(ep, readFile, "", False, False)
+                                If Not mblnStopRequested Then
+                                    Call ShowDetailedProgressTrack(mstrRootFolder, readFile, "", False, False)
                                     Await Traversal(targetcomputer, readFile, sourceFolder, currentuser)
                                 End If
                             End If
@@ -345,9 +345,9 @@ Partial Public Class BuiltinReports
                 Dim subDir As String = String.Empty
 
                 For Each subDir In subDirectory1
-                    If Tboj4Z IsNot Nothing Then
-                        If Not String.IsNullOrEmpty(Tboj4Z.Text) Then
-                            fsTfN = True
+                    If CancelTextBox IsNot Nothing Then
+                        If Not String.IsNullOrEmpty(CancelTextBox.Text) Then
+                            mblnStopRequested = True
                         End If
                     End If
                     If String.IsNullOrEmpty(subDir) Then
@@ -400,7 +400,7 @@ Partial Public Class BuiltinReports
                 Dim nc As String = String.Empty
                 nc = String.Empty
 
-                Call GetErrorDetailsForSaving(False, ep, ParentDirectory, tpath1, nc, txpath)
+                Call GetErrorDetailsForSaving(False, mstrRootFolder, ParentDirectory, tpath1, nc, txpath)
 
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If errorDescription = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then

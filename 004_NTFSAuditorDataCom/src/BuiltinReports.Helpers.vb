@@ -1700,10 +1700,10 @@ Partial Public Class BuiltinReports
         Return Not lstComparedFolders.Add(strFolderPath)
     End Function
 
-    ''' <summary>The compared root (source or target folder of the compare) that the folder being read (ep) lies under.</summary>
+    ''' <summary>The compared root (source or target folder of the compare) that the folder being read (mstrRootFolder) lies under.</summary>
     Private ReadOnly Property CurrentRootPath As String
         Get
-            If Not String.IsNullOrEmpty(strTargetFolderPath) AndAlso ep.StartsWith(strTargetFolderPath, StringComparison.InvariantCultureIgnoreCase) AndAlso (String.IsNullOrEmpty(strSourceFolderPath) OrElse Not ep.StartsWith(strSourceFolderPath, StringComparison.InvariantCultureIgnoreCase) OrElse strTargetFolderPath.Length > strSourceFolderPath.Length) Then Return strTargetFolderPath
+            If Not String.IsNullOrEmpty(strTargetFolderPath) AndAlso mstrRootFolder.StartsWith(strTargetFolderPath, StringComparison.InvariantCultureIgnoreCase) AndAlso (String.IsNullOrEmpty(strSourceFolderPath) OrElse Not mstrRootFolder.StartsWith(strSourceFolderPath, StringComparison.InvariantCultureIgnoreCase) OrElse strTargetFolderPath.Length > strSourceFolderPath.Length) Then Return strTargetFolderPath
             Return strSourceFolderPath
         End Get
     End Property

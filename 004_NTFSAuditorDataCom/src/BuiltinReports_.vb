@@ -11,10 +11,10 @@ Partial Public Class BuiltinReports
     ''' </summary>
     Private Async Function TraverseDirectoryWithFileAfterLevels(SearchLevels As Long, path As String, sourceName As String, sACTrustee As String, scanOptions As String, MaxLevels As Long) As Task
 
-        ' Any non-blank text in Tboj4Z ends this call before any work is done. Because
+        ' Any non-blank text in CancelTextBox ends this call before any work is done. Because
         ' every recursive call checks this first, a stop request also ends the walk of deeper
         ' folders.
-        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) Then fsTfN = True : Exit Function
+        If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim) Then mblnStopRequested = True : Exit Function
 
         ' And binds tighter than Or, so this reads (fn And Report210) Or not Report210.
         ' Every other report always scans here, and Report210 scans only when fn is set.
@@ -26,8 +26,8 @@ Partial Public Class BuiltinReports
                 ' deeper levels can still reach the start level.
                 If Subfolderlevel >= SearchLevels Then Exit Try
 
-                If Not fsTfN Then
-                    ShowDetailedProgressTrack(ep, path, "", False, False)
+                If Not mblnStopRequested Then
+                    ShowDetailedProgressTrack(mstrRootFolder, path, "", False, False)
                     Await Traversal(sourceName, path, sACTrustee, scanOptions)
                 End If
 
@@ -38,12 +38,12 @@ Partial Public Class BuiltinReports
                     For Each FileName In Files
                         ' Once stop is requested, the remaining files are skipped through Continue
                         ' For rather than by leaving the loop.
-                        If If(Tboj4Z.Text.Trim, String.Empty) <> String.Empty Then fsTfN = True
+                        If If(CancelTextBox.Text.Trim, String.Empty) <> String.Empty Then mblnStopRequested = True
                         If FileName <> String.Empty Then
 
-                            If fsTfN Then Continue For
+                            If mblnStopRequested Then Continue For
 
-                            ShowDetailedProgressTrack(ep, FileName, "", False, False)
+                            ShowDetailedProgressTrack(mstrRootFolder, FileName, "", False, False)
                             Await Traversal(sourceName, FileName, sACTrustee, scanOptions)
 
                         End If
@@ -66,7 +66,7 @@ Partial Public Class BuiltinReports
             If dirs Is Nothing Then Exit Function
 
             For Each dir As String In dirs
-                If Tboj4Z IsNot Nothing AndAlso If(Tboj4Z.Text, String.Empty) <> String.Empty Then fsTfN = True
+                If CancelTextBox IsNot Nothing AndAlso If(CancelTextBox.Text, String.Empty) <> String.Empty Then mblnStopRequested = True
                 If dir <> String.Empty Then
                     ' A subfolder is skipped with its whole subtree when its name from
                     ' GetPathNameFromUNCPath starts with any SearchStartStringlist entry or ends
@@ -106,7 +106,7 @@ NextDirectory:
                 Dim RES As String = String.Empty
                 Dim SID As String = String.Empty
                 Dim ProcName = String.Empty
-                GetErrorDetailsForSaving(False, ep, path, RES, SID, ProcName)
+                GetErrorDetailsForSaving(False, mstrRootFolder, path, RES, SID, ProcName)
 
                 ' Only when BackEndDatabase is 0, the long-path message is cut to its first
                 ' sentence, and RES and ProcName of 240 characters or more are cut to 200. For
@@ -145,7 +145,7 @@ NextDirectory:
     ''' </summary>
     Private Async Function TraverseDirectoryWithFileLeafLevels(SearchLevels As Long, path As String, sourceName As String, sACTrustee As String, scanOptions As String, MaxLevels As Long) As Task
 
-        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) Then fsTfN = True : Exit Function
+        If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim) Then mblnStopRequested = True : Exit Function
 
         If fn = True And nqShBZ = "Report210" Or nqShBZ <> "Report210" Then
 
@@ -157,8 +157,8 @@ NextDirectory:
                 ' catch after the walk.
                 If chkdir.Count <> 0 Then Exit Try
 
-                If Not fsTfN Then
-                    ShowDetailedProgressTrack(ep, path, "", False, False)
+                If Not mblnStopRequested Then
+                    ShowDetailedProgressTrack(mstrRootFolder, path, "", False, False)
                     Await Traversal(sourceName, path, sACTrustee, scanOptions)
                 End If
 
@@ -168,13 +168,13 @@ NextDirectory:
 
                     For Each FileName In Files
 
-                        If If(Tboj4Z.Text.Trim, String.Empty) <> String.Empty Then fsTfN = True
+                        If If(CancelTextBox.Text.Trim, String.Empty) <> String.Empty Then mblnStopRequested = True
                         If chkdir.Count = 0 Then
                             If FileName <> String.Empty Then
 
-                                If fsTfN Then Continue For
+                                If mblnStopRequested Then Continue For
 
-                                ShowDetailedProgressTrack(ep, FileName, "", False, False)
+                                ShowDetailedProgressTrack(mstrRootFolder, FileName, "", False, False)
                                 Await Traversal(sourceName, FileName, sACTrustee, scanOptions)
 
                             End If
@@ -196,7 +196,7 @@ NextDirectory:
             If dirs Is Nothing Then Exit Function
 
             For Each dir As String In dirs
-                If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text) Then fsTfN = True
+                If CancelTextBox IsNot Nothing AndAlso Not String.IsNullOrEmpty(CancelTextBox.Text) Then mblnStopRequested = True
                 If Not String.IsNullOrEmpty(dir) Then
                     ' A subfolder is skipped with its whole subtree when its name starts with a
                     ' SearchStartStringlist entry or ends with a SearchEndStringlist entry. Case
@@ -232,7 +232,7 @@ NextDirectory:
                 Dim RES As String = String.Empty
                 Dim SID As String = String.Empty
                 Dim ProcName = String.Empty
-                GetErrorDetailsForSaving(False, ep, path, RES, SID, ProcName)
+                GetErrorDetailsForSaving(False, mstrRootFolder, path, RES, SID, ProcName)
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     If errDescofVista = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
@@ -265,7 +265,7 @@ NextDirectory:
     ''' </summary>
     Private Async Function TraverseDirectoryForOwnerUptoLevels(SearchLevels As Long, path As String, sourceName As String, sACTrustee As String, scanOptions As String, MaxLevels As Long) As Task
 
-        If Not String.IsNullOrEmpty(Tboj4Z.Text.Trim) Then fsTfN = True : Exit Function
+        If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim) Then mblnStopRequested = True : Exit Function
 
         If SearchLevels >= MaxLevels Then Exit Function
 
@@ -278,10 +278,10 @@ NextDirectory:
                 Dim FileName As String = String.Empty
                 If Files IsNot Nothing Then
                     For Each FileName In Files
-                        If If(Tboj4Z.Text.Trim, String.Empty) <> String.Empty Then fsTfN = True
+                        If If(CancelTextBox.Text.Trim, String.Empty) <> String.Empty Then mblnStopRequested = True
                         If FileName <> String.Empty Then
-                            If fsTfN Then Continue For
-                            ShowDetailedProgressTrack(ep, FileName, "", False, False)
+                            If mblnStopRequested Then Continue For
+                            ShowDetailedProgressTrack(mstrRootFolder, FileName, "", False, False)
                             Await Traversal(sourceName, FileName, sACTrustee, scanOptions)
                         End If
                     Next
@@ -299,7 +299,7 @@ NextDirectory:
             If dirs Is Nothing Then Exit Function
 
             For Each dir As String In dirs
-                If Tboj4Z IsNot Nothing AndAlso Not String.IsNullOrEmpty(Tboj4Z.Text) Then fsTfN = True
+                If CancelTextBox IsNot Nothing AndAlso Not String.IsNullOrEmpty(CancelTextBox.Text) Then mblnStopRequested = True
                 If Not String.IsNullOrEmpty(dir) Then
                     If SearchStartStringlist.Count <> 0 Or SearchEndStringlist.Count <> 0 Then
                         If SearchStartStringlist.Count <> 0 Then
@@ -317,8 +317,8 @@ NextDirectory:
                     End If
                     ' After a stop request, the remaining subfolders are neither scanned nor
                     ' walked.
-                    If fsTfN Then Continue For
-                    ShowDetailedProgressTrack(ep, dir, "", False, False)
+                    If mblnStopRequested Then Continue For
+                    ShowDetailedProgressTrack(mstrRootFolder, dir, "", False, False)
                     ' The subfolder is scanned before recursing, so its entry comes before the
                     ' entries of its contents.
                     Await Traversal(sourceName, dir, sACTrustee, scanOptions)
@@ -339,7 +339,7 @@ NextDirectory:
                 Dim RES As String = String.Empty
                 Dim SID As String = String.Empty
                 Dim ProcName = String.Empty
-                GetErrorDetailsForSaving(False, ep, path, RES, SID, ProcName)
+                GetErrorDetailsForSaving(False, mstrRootFolder, path, RES, SID, ProcName)
 
                 ' Only when BackEndDatabase is 0, the long-path message is shortened, and RES and
                 ' ProcName of 240 characters or more are cut to 200 characters.
