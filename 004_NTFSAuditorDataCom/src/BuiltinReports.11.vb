@@ -13,8 +13,8 @@ Partial Public Class BuiltinReports
         End Get
     End Property
 
-    Private nqShBZ As String
-    Private fn As Boolean
+    Private mstrCurrentReport As String
+    Private mblnIncludeFiles As Boolean
 
     ''' <summary>
     ''' This holds domain controller details keyed by upper-cased domain name.
@@ -467,10 +467,10 @@ L300:
             Next 'subdirectory
 
 
-            ' And binds tighter than Or, so this reads (fn And nqShBZ = "Report210") Or nqShBZ <>
+            ' And binds tighter than Or, so this reads (mblnIncludeFiles And mstrCurrentReport = "Report210") Or mstrCurrentReport <>
             ' "Report210". Files are added for every report except Report210, and for Report210
-            ' only when fn is True.
-            If fn = True And nqShBZ = "Report210" Or nqShBZ <> "Report210" Then
+            ' only when mblnIncludeFiles is True.
+            If mblnIncludeFiles = True And mstrCurrentReport = "Report210" Or mstrCurrentReport <> "Report210" Then
                 fileEntries = System.IO.Directory.GetFiles(targetDirectory)
 
                 For Each FileName In fileEntries

@@ -719,7 +719,7 @@ Partial Public Class BuiltinReports
 
 
                     If Not boolisaccountFound Then
-                        If nqShBZ = "Report219" Then
+                        If mstrCurrentReport = "Report219" Then
                             Dim alDomain As List(Of String) = Nothing
                             If strAccountType = "Group" Or strAccountType = "Alias" Then
                                 ' alDomain(0) needs at least one stored entry for the domain.
@@ -750,7 +750,7 @@ Partial Public Class BuiltinReports
                 End If
 
             ElseIf Not boolisaccountFound Then
-                If nqShBZ = "Report219" Then
+                If mstrCurrentReport = "Report219" Then
                     Dim alDomain As List(Of String) = Nothing
                     If strAccountType = "Group" Or strAccountType = "Alias" Then
                         alDomain = ADConnectionManager.GetStoredPasswordsForDomain(strDomainName)

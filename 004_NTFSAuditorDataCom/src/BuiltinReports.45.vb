@@ -538,9 +538,9 @@ Partial Public Class BuiltinReports
             Return
         End If
 
-        ' Runs only when fn is True and nqShBZ equals "Report210". Only files directly in
+        ' Runs only when mblnIncludeFiles is True and mstrCurrentReport equals "Report210". Only files directly in
         ' targetDirectory are visited, never its subfolders.
-        If fn And nqShBZ = "Report210" Then
+        If mblnIncludeFiles And mstrCurrentReport = "Report210" Then
 
 
             Dim fileEntries As String() = Directory.GetFiles(targetDirectory)

@@ -25,9 +25,9 @@ Partial Public Class BuiltinReports
             Me.mblnStopRequested = True
             Exit Function
         End If
-        ' The file step is skipped only when nqShBZ is "Report210" and fn is False. Subfolders
+        ' The file step is skipped only when mstrCurrentReport is "Report210" and mblnIncludeFiles is False. Subfolders
         ' below are walked in every case.
-        If (fn And nqShBZ = "Report210") Or Not (nqShBZ = "Report210") Then
+        If (mblnIncludeFiles And mstrCurrentReport = "Report210") Or Not (mstrCurrentReport = "Report210") Then
             Try
                 Dim fileobjectSumColl As String() = Directory.GetFiles(path)
 
@@ -181,9 +181,9 @@ NextFolder:
         If levels < TotalSubLevels Then
             Exit Function
         End If
-        ' Same rule as the unlimited walk: files are skipped only when nqShBZ is "Report210" and
-        ' fn is False.
-        If (fn And nqShBZ = "Report210") Or Not (nqShBZ = "Report210") Then
+        ' Same rule as the unlimited walk: files are skipped only when mstrCurrentReport is "Report210" and
+        ' mblnIncludeFiles is False.
+        If (mblnIncludeFiles And mstrCurrentReport = "Report210") Or Not (mstrCurrentReport = "Report210") Then
             Try
                 Dim FileobjectSumColl As String() = Directory.GetFiles(Path)
 
@@ -312,7 +312,7 @@ NextFolder:
             Me.mblnStopRequested = True
             Exit Function
         End If
-        If (fn And nqShBZ = "Report210") Or Not (nqShBZ = "Report210") Then
+        If (mblnIncludeFiles And mstrCurrentReport = "Report210") Or Not (mstrCurrentReport = "Report210") Then
             Try
                 ' At the matching depth the folder itself is processed before its files. Folders
                 ' above or below Subfolderlevel report nothing.

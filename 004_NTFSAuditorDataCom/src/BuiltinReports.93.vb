@@ -4,7 +4,7 @@ Imports NTFSSecurityManagementSuiteCommon
 Partial Public Class BuiltinReports
 
     ''' <summary>
-    ''' Records a folder only when its depth equals Subfolderlevel, plus its files when fn
+    ''' Records a folder only when its depth equals Subfolderlevel, plus its files when mblnIncludeFiles
     ''' is set. It still recurses into every subfolder below that level, so the whole tree under the
     ''' start folder is walked. Subfolder calls are awaited one at a time, so report rows come out
     ''' in depth-first order.
@@ -25,7 +25,7 @@ Partial Public Class BuiltinReports
                 End If
                 ' Exit Try leaves only the recording block. The subfolder walk in the second Try
                 ' still runs, and that is how deeper levels are reached.
-                If Not fn Then
+                If Not mblnIncludeFiles Then
                     Exit Try
                 End If
                 ' If listing files fails, the first Catch only logs the error, and the subfolders
@@ -184,7 +184,7 @@ Partial Public Class BuiltinReports
                 Await Traversal(targetcomputer, ParentDirectory, sourceFolder, currentuser)
             End If
             ' Exit Try leaves only the recording block. The subfolder walk below still runs.
-            If Not fn Then
+            If Not mblnIncludeFiles Then
                 Exit Try
             End If
 
@@ -294,7 +294,7 @@ Partial Public Class BuiltinReports
 
     ''' <summary>
     ''' Records only leaf folders, meaning those whose listing returns no subfolders, together with
-    ''' their files when fn is set. Non-leaf folders are walked but never written.
+    ''' their files when mblnIncludeFiles is set. Non-leaf folders are walked but never written.
     ''' </summary>
     Private Async Function TraverseDirectoryForOwnerLeafLevels(CurrentLevel As Long, ByVal ParentDirectory As String, targetcomputer As String, sourceFolder As String, currentuser As String, ByVal MaxLevel As Long) As Task
         If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim()) Then
@@ -311,7 +311,7 @@ Partial Public Class BuiltinReports
                     Call ShowDetailedProgressTrack(mstrRootFolder, ParentDirectory, "", False, False)
                     Await Traversal(targetcomputer, ParentDirectory, sourceFolder, currentuser)
                 End If
-                If Not fn Then
+                If Not mblnIncludeFiles Then
                     Exit Try
                 End If
 

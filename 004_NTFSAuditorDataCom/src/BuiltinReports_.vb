@@ -16,9 +16,9 @@ Partial Public Class BuiltinReports
         ' folders.
         If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim) Then mblnStopRequested = True : Exit Function
 
-        ' And binds tighter than Or, so this reads (fn And Report210) Or not Report210.
-        ' Every other report always scans here, and Report210 scans only when fn is set.
-        If fn = True And nqShBZ = "Report210" Or nqShBZ <> "Report210" Then
+        ' And binds tighter than Or, so this reads (mblnIncludeFiles And Report210) Or not Report210.
+        ' Every other report always scans here, and Report210 scans only when mblnIncludeFiles is set.
+        If mblnIncludeFiles = True And mstrCurrentReport = "Report210" Or mstrCurrentReport <> "Report210" Then
 
             Try
 
@@ -147,7 +147,7 @@ NextDirectory:
 
         If Not String.IsNullOrEmpty(CancelTextBox.Text.Trim) Then mblnStopRequested = True : Exit Function
 
-        If fn = True And nqShBZ = "Report210" Or nqShBZ <> "Report210" Then
+        If mblnIncludeFiles = True And mstrCurrentReport = "Report210" Or mstrCurrentReport <> "Report210" Then
 
             Try
 
@@ -269,8 +269,8 @@ NextDirectory:
 
         If SearchLevels >= MaxLevels Then Exit Function
 
-        ' Files are scanned only when fn is set, whatever the report.
-        If fn Then
+        ' Files are scanned only when mblnIncludeFiles is set, whatever the report.
+        If mblnIncludeFiles Then
 
             Try
 
