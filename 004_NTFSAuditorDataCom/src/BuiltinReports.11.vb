@@ -19,7 +19,7 @@ Partial Public Class BuiltinReports
     ''' <summary>
     ''' This holds domain controller details keyed by upper-cased domain name.
     ''' </summary>
-    Private gf As Dictionary(Of String, DomainDCInfo)
+    Private mdictDomainControllers As Dictionary(Of String, DomainDCInfo)
 
     ''' <summary>
     '''  Process directory with file while conducting audit or search for special permission

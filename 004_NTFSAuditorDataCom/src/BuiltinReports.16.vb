@@ -21,7 +21,7 @@ Imports Pelvera.NTFSAuditor.DynamicAccessControl
 
 Partial Public Class BuiltinReports
 #Region "Variables"
-    Private eb As String
+    Private mstrReportDBName As String
 
     'A boolean value to represent the status of 'Use windows user credentials'.
 
@@ -273,7 +273,7 @@ Partial Public Class BuiltinReports
             ' This matches the exact text GetErrorInfo assigns for code 1223; changing that
             ' text there stops the cancellation from being recorded.
             If strErrorDescription = "The operation was cancelled by the user" Then
-                SetErrorInfo(eb, strServerName, "Builtin-Folder Permissions", "Operation Cancelled", -1, "The operation was cancelled by the user.", "Built-in Reports", "Getenvironment Info")
+                SetErrorInfo(mstrReportDBName, strServerName, "Builtin-Folder Permissions", "Operation Cancelled", -1, "The operation was cancelled by the user.", "Built-in Reports", "Getenvironment Info")
             End If
             ' Only a zero result leaves the description empty, so any nonzero code, or an
             ' exception, returns False.
@@ -457,17 +457,17 @@ Partial Public Class BuiltinReports
                     strExcSP = YES
                     If Not String.IsNullOrEmpty(ReportId) Then
                         If String.Equals(ReportId, "Report225", StringComparison.InvariantCultureIgnoreCase) Then
-                            If iMWy = True Then
+                            If mblnSelectedAccountsFound = True Then
 
                                 StoreFileProperties(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
                                 StoreFolderSecurity(mstrPermissionTable, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")
                             Else
 
-                                ' iMWy is read again after GetSelectedAccountsFromDB; on this
+                                ' mblnSelectedAccountsFound is read again after GetSelectedAccountsFromDB; on this
                                 ' branch a row is written only if it is True at that point.
                                 GetSelectedAccountsFromDB(ReportId, strShareUNCPath, MainTable, mstrPermissionTable)
 
-                                If iMWy = True Then
+                                If mblnSelectedAccountsFound = True Then
 
                                     StoreFileProperties(MainTable, i_strPermTrustee, strFinalPath, strOwner, strType, i_strFileName, strDomName, False)
                                     StoreFolderSecurity(mstrPermissionTable, i_strPermTrustee, strFinalPath, strOwner, i_strFileName, strExcSPAccount, strExcSPFolder, strExcSP, strExcSPADInfo, "", "", "", "", False, "")

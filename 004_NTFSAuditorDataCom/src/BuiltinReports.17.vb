@@ -9,7 +9,7 @@ Imports VB = Microsoft.VisualBasic
 Partial Public Class BuiltinReports
 
 
-    Private EDWS5Z As Boolean
+    Private mblnSkipAccountByStatus As Boolean
 
 
     ''' <summary>
@@ -421,8 +421,8 @@ Partial Public Class BuiltinReports
                 ' Cached domain entries are found by a case-insensitive key comparison. Each entry
                 ' supplies the domain controller plus the user name, password and rights flag used
                 ' for the status query below.
-                If Not VB.IsNothing(gf) AndAlso gf.Count > 0 Then
-                    For Each pair As KeyValuePair(Of String, DomainDCInfo) In gf
+                If Not VB.IsNothing(mdictDomainControllers) AndAlso mdictDomainControllers.Count > 0 Then
+                    For Each pair As KeyValuePair(Of String, DomainDCInfo) In mdictDomainControllers
                         If String.Equals(pair.Key, strDomainName, StringComparison.InvariantCultureIgnoreCase) Then
                             dcInfo = pair.Value
                             Exit For
@@ -444,11 +444,11 @@ Partial Public Class BuiltinReports
                     If AssignedDomainController = String.Empty Then
                         WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "StoreEffectivePermissionForUser")
                     Else
-                        If Not gf.ContainsKey(strDomainName.ToUpper) Then
+                        If Not mdictDomainControllers.ContainsKey(strDomainName.ToUpper) Then
                             ' The key is upper-cased so the same domain given in a different case
                             ' reuses this entry. The entry records the current user name, password
                             ' and rights flag.
-                            gf.Add(strDomainName.ToUpper, New DomainDCInfo With {.DomainName = strDomainName, .DCName = AssignedDomainController, .UserName = mstrDomainUserName, .Password = mstrDomainPassword, .IsHasRights = mblnHasRights})
+                            mdictDomainControllers.Add(strDomainName.ToUpper, New DomainDCInfo With {.DomainName = strDomainName, .DCName = AssignedDomainController, .UserName = mstrDomainUserName, .Password = mstrDomainPassword, .IsHasRights = mblnHasRights})
                         End If
                     End If
 
@@ -489,19 +489,19 @@ Partial Public Class BuiltinReports
             ' The filters match the exact strings built above. "User (Expired, Disabled)" is
             ' skipped when either option is on.
             If (DisabledAccounts Or ExpiredAccounts) Then
-                EDWS5Z = False
+                mblnSkipAccountByStatus = False
                 If DisabledAccounts Then
                     If accountStatus = "User (Disabled)" Then
-                        EDWS5Z = True
+                        mblnSkipAccountByStatus = True
                     ElseIf accountStatus = "User (Expired, Disabled)" Then
-                        EDWS5Z = True
+                        mblnSkipAccountByStatus = True
                     End If
                 End If
                 If ExpiredAccounts Then
                     If accountStatus = "User (Expired)" Then
-                        EDWS5Z = True
+                        mblnSkipAccountByStatus = True
                     ElseIf accountStatus = "User (Expired, Disabled)" Then
-                        EDWS5Z = True
+                        mblnSkipAccountByStatus = True
                     End If
                 End If
             End If
@@ -526,25 +526,25 @@ Partial Public Class BuiltinReports
             ' Only the Access and SQL CE 3.5 backends store a row here. The Access path passes
             ' trimLongPath as False, so its paths are never shortened.
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-                If IsArrayEmpty(permissions) AndAlso Not EDWS5Z Then
+                If IsArrayEmpty(permissions) AndAlso Not mblnSkipAccountByStatus Then
                     StoreEffectivePermissionForUserOLEDB(mstrPermissionTable, AssignedServerName, shareName, folderName, folderPath, accountName, "", "", "", inheritanceType, "", "", "", False, accountStatus)
                 End If
                 If IsFullControlPermission(permissions) Then
-                    If Not EDWS5Z Then
+                    If Not mblnSkipAccountByStatus Then
                         StoreEffectivePermissionForUserOLEDB(mstrPermissionTable, AssignedServerName, shareName, folderName, folderPath, accountName, "Full control", "", "", inheritanceType, "", "", "", False, accountStatus)
                     End If
-                ElseIf Not EDWS5Z Then
+                ElseIf Not mblnSkipAccountByStatus Then
                     StoreEffectivePermissionForUserOLEDB(mstrPermissionTable, AssignedServerName, shareName, folderName, folderPath, accountName, sbPermissionList.ToString, "", "", inheritanceType, "", "", "", False, accountStatus)
                 End If
             ElseIf ADConnectionManager.BackEndDatabase = NTFSAuditor_BackEnd_Type.SQLCE35DB Then
-                If IsArrayEmpty(permissions) AndAlso Not EDWS5Z Then
+                If IsArrayEmpty(permissions) AndAlso Not mblnSkipAccountByStatus Then
                     StoreEffectivePermissionForUser(mstrPermissionTable, AssignedServerName, shareName, folderName, folderPath, accountName, "", "", "", accountStatus, inheritanceType, "", "", "", reportedValues)
                 End If
                 If IsFullControlPermission(permissions) Then
-                    If Not EDWS5Z Then
+                    If Not mblnSkipAccountByStatus Then
                         StoreEffectivePermissionForUser(mstrPermissionTable, AssignedServerName, shareName, folderName, folderPath, accountName, "Full control", "", "", accountStatus, inheritanceType, "", "", "", reportedValues)
                     End If
-                ElseIf Not EDWS5Z Then
+                ElseIf Not mblnSkipAccountByStatus Then
                     StoreEffectivePermissionForUser(mstrPermissionTable, AssignedServerName, shareName, folderName, folderPath, accountName, sbPermissionList.ToString, "", "", accountStatus, inheritanceType, "", "", "", reportedValues)
                 End If
             End If

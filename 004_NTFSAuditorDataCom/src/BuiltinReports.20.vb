@@ -242,7 +242,7 @@ Partial Public Class BuiltinReports
             ' run without domain controller details.
             If Not String.IsNullOrEmpty(strDomainforGetPermiison) Then
 
-                For Each de As KeyValuePair(Of String, DomainDCInfo) In gf
+                For Each de As KeyValuePair(Of String, DomainDCInfo) In mdictDomainControllers
                     ' Matching ignores case, so an entry stored under the upper-cased domain
                     ' name is found whatever casing the caller uses.
                     If String.Equals(de.Key, strDomainforGetPermiison, StringComparison.InvariantCultureIgnoreCase) Then
@@ -258,7 +258,7 @@ Partial Public Class BuiltinReports
                     g_strPassword = dThisEntry.Password
                     g_blnHasRights = dThisEntry.IsHasRights
                 Else
-                    SyncLock gf
+                    SyncLock mdictDomainControllers
                         GetDomainControllerInfo(strDomainforGetPermiison, objDCName, g_strDomainName, g_strUserName, g_strPassword, g_blnHasRights)
 
                         ' If no domain controller is found nothing is stored, so the next call
@@ -269,7 +269,7 @@ Partial Public Class BuiltinReports
                             ' The key is checked again inside the lock because another thread
                             ' may have stored the same domain after the search above. Add on
                             ' an existing key would throw.
-                            If Not gf.ContainsKey(strDomainforGetPermiison.ToUpper) Then
+                            If Not mdictDomainControllers.ContainsKey(strDomainforGetPermiison.ToUpper) Then
                                 Dim dThisEntry1 As New DomainDCInfo
                                 dThisEntry1.DomainName = strDomainforGetPermiison
                                 dThisEntry1.DCName = g_strDomainName
@@ -279,7 +279,7 @@ Partial Public Class BuiltinReports
                                 dThisEntry1.ServerName = strObjectType
 
                                 dThisEntry = dThisEntry1
-                                gf.Add(strDomainforGetPermiison.ToUpper, dThisEntry)
+                                mdictDomainControllers.Add(strDomainforGetPermiison.ToUpper, dThisEntry)
                             End If
                         End If
                     End SyncLock

@@ -667,7 +667,7 @@ Partial Public Class BuiltinReports
 
             ' Access types other than 3 with only an account filter and no permission filter. Each
             ' filter account found in the ACL is recorded once.
-            If InheritanceMode <> 3 AndAlso NotExactAccount AndAlso fb.Count > 0 AndAlso (BasicPermissions.Count > 0 Or CommonPermissions.Count > 0 Or AdvancedPermissions.Count > 0) = False Then
+            If InheritanceMode <> 3 AndAlso NotExactAccount AndAlso mdictFilterAccounts.Count > 0 AndAlso (BasicPermissions.Count > 0 Or CommonPermissions.Count > 0 Or AdvancedPermissions.Count > 0) = False Then
                 Dim NotExactAccountDict As Dictionary(Of String, List(Of String)) = New Dictionary(Of String, List(Of String))
                 For Each ar As FileSystemAccessRule In rules
                     Dim NotExactAccountList As List(Of String) = New List(Of String)
@@ -675,7 +675,7 @@ Partial Public Class BuiltinReports
                     ' The lower, upper and original spellings are all tried so that names stored
                     ' in either case are found. The key is stored in lowercase, and checking all
                     ' three spellings keeps Add from throwing on a repeat.
-                    If (fb.ContainsKey(sAccountName.ToLower) Or fb.ContainsKey(sAccountName.ToUpper) Or fb.ContainsKey(sAccountName)) AndAlso Not (NotExactAccountDict.ContainsKey(sAccountName.ToLower) Or NotExactAccountDict.ContainsKey(sAccountName.ToUpper) Or NotExactAccountDict.ContainsKey(sAccountName)) Then
+                    If (mdictFilterAccounts.ContainsKey(sAccountName.ToLower) Or mdictFilterAccounts.ContainsKey(sAccountName.ToUpper) Or mdictFilterAccounts.ContainsKey(sAccountName)) AndAlso Not (NotExactAccountDict.ContainsKey(sAccountName.ToLower) Or NotExactAccountDict.ContainsKey(sAccountName.ToUpper) Or NotExactAccountDict.ContainsKey(sAccountName)) Then
                         NotExactAccountDict.Add(sAccountName.ToLower, NotExactAccountList)
 
                     End If
@@ -684,9 +684,9 @@ Partial Public Class BuiltinReports
                 ' when more than one account is filtered and at least one appears. Example: 3
                 ' filter names with 1 found gives True; 1 name with 0 found gives False.
                 If ShowExactAccount Then
-                    If fb.Count = NotExactAccountDict.Count Then
+                    If mdictFilterAccounts.Count = NotExactAccountDict.Count Then
                         DidUserHaveDeniedPremission = True
-                    ElseIf (fb.Count > 1 And NotExactAccountDict.Count > 0) Then
+                    ElseIf (mdictFilterAccounts.Count > 1 And NotExactAccountDict.Count > 0) Then
                         DidUserHaveDeniedPremission = True
                     Else
                         DidUserHaveDeniedPremission = False
@@ -695,7 +695,7 @@ Partial Public Class BuiltinReports
                     ' Otherwise the folder is marked only when every filter account appears.
                     ' Example: 2 names with 2 found gives True; 2 names with 1 found gives False.
                     If NotExactAccountDict.Count > 0 Then
-                        If fb.Count >= 1 And fb.Count = NotExactAccountDict.Count Then
+                        If mdictFilterAccounts.Count >= 1 And mdictFilterAccounts.Count = NotExactAccountDict.Count Then
                             DidUserHaveDeniedPremission = True
                         Else
                             DidUserHaveDeniedPremission = False
@@ -710,7 +710,7 @@ Partial Public Class BuiltinReports
             ' Access type 3 with only an account filter. ToBreakLoop records an inherited hit and
             ' ToBreakLoopGrp an explicit one. They become DidGrpHaveAllowPremission and
             ' DidWellknownSidHaveAllowPremission below.
-            If InheritanceMode = 3 AndAlso NotExactAccount AndAlso fb.Count > 0 AndAlso (BasicPermissions.Count > 0 Or CommonPermissions.Count > 0 Or AdvancedPermissions.Count > 0) = False Then
+            If InheritanceMode = 3 AndAlso NotExactAccount AndAlso mdictFilterAccounts.Count > 0 AndAlso (BasicPermissions.Count > 0 Or CommonPermissions.Count > 0 Or AdvancedPermissions.Count > 0) = False Then
                 Dim NotExactAccountDictDen As Dictionary(Of String, List(Of String)) = New Dictionary(Of String, List(Of String))
                 Dim ToBreakLoop As Boolean = False
                 Dim ToBreakLoopGrp As Boolean = False
@@ -721,8 +721,8 @@ Partial Public Class BuiltinReports
                 For Each ar As FileSystemAccessRule In rules
                     Dim NotExactAccountList As List(Of String) = New List(Of String)
                     TranslateAccountSid(DirectCast(ar.IdentityReference, SecurityIdentifier), bsdServer, sAccountName, sAceTypeDesc, "")
-                    If fb.Count > 0 Then
-                        If (fb.ContainsKey(sAccountName.ToLower) Or fb.ContainsKey(sAccountName.ToUpper) Or fb.ContainsKey(sAccountName)) Then
+                    If mdictFilterAccounts.Count > 0 Then
+                        If (mdictFilterAccounts.ContainsKey(sAccountName.ToLower) Or mdictFilterAccounts.ContainsKey(sAccountName.ToUpper) Or mdictFilterAccounts.ContainsKey(sAccountName)) Then
 
                             If Not (NotExactAccountDictDen.ContainsKey(sAccountName.ToLower) Or NotExactAccountDictDen.ContainsKey(sAccountName.ToUpper) Or NotExactAccountDictDen.ContainsKey(sAccountName)) Then
                                 ' Stored here under the original spelling, unlike the lowercase
@@ -742,7 +742,7 @@ Partial Public Class BuiltinReports
 
                             End If
                         ElseIf ACLSelectAccount AndAlso NotExactAccount Then
-                            For Each s1 As String In fb.Keys
+                            For Each s1 As String In mdictFilterAccounts.Keys
                                 If ar.IsInherited Then
                                     ToBreakLoop = True
                                 Else
@@ -757,7 +757,7 @@ Partial Public Class BuiltinReports
                 ' the inherited/explicit marks. Example: 2 filter names with 2 found gives False,
                 ' False.
                 If ShowExactAccount And NotExactAccount Then
-                    If NotExactAccountDictDen.Count = fb.Count Then
+                    If NotExactAccountDictDen.Count = mdictFilterAccounts.Count Then
                         DidGrpHaveAllowPremission = False
                         DidWellknownSidHaveAllowPremission = False
                     Else
@@ -797,7 +797,7 @@ Partial Public Class BuiltinReports
             ' otherwise.
             If InheritanceMode = 3 And NotExactAccount = True And NotExact = True Then
 
-                If fb.Count > 0 Then
+                If mdictFilterAccounts.Count > 0 Then
                     If BasicPermissions.Count > 0 Or CommonPermissions.Count > 0 Or AdvancedPermissions.Count > 0 Then
 
                         DidWellknownSidHaveAllowPremission = False
@@ -821,7 +821,7 @@ Partial Public Class BuiltinReports
                                     If GetOrderedList.Count > 0 Then
                                         For Each s As String In BasicPermissions
                                             If String.Equals(s, GetOrderedList(0), StringComparison.InvariantCultureIgnoreCase) Then
-                                                For Each a As String In fb.Keys
+                                                For Each a As String In mdictFilterAccounts.Keys
                                                     If String.Equals(a, sAccountName, StringComparison.InvariantCultureIgnoreCase) AndAlso ar.IsInherited Then
                                                         DidUserHaveAllowPremission = True
                                                     End If
@@ -831,7 +831,7 @@ Partial Public Class BuiltinReports
                                                 Next
                                             End If
                                             If String.Equals(s, GetOrderedList(0), StringComparison.InvariantCultureIgnoreCase) = False Then
-                                                For Each a As String In fb.Keys
+                                                For Each a As String In mdictFilterAccounts.Keys
                                                     If String.Equals(a, sAccountName, StringComparison.InvariantCultureIgnoreCase) = False AndAlso ar.IsInherited Then
                                                         DidGrpHaveAllowPremission = True
                                                     Else
@@ -853,7 +853,7 @@ Partial Public Class BuiltinReports
                                     If GetOrderedList.Count <= 0 Then
                                         For Each s As String In CommonPermissions
                                             If String.Equals(s, sBasicperm, StringComparison.InvariantCultureIgnoreCase) Then
-                                                For Each a As String In fb.Keys
+                                                For Each a As String In mdictFilterAccounts.Keys
                                                     If String.Equals(a, sAccountName, StringComparison.InvariantCultureIgnoreCase) AndAlso ar.IsInherited Then
                                                         DidUserHaveAllowPremission = True
                                                     End If
@@ -863,7 +863,7 @@ Partial Public Class BuiltinReports
                                                 Next
                                             End If
                                             If String.Equals(s, sBasicperm, StringComparison.InvariantCultureIgnoreCase) = False Then
-                                                For Each a As String In fb.Keys
+                                                For Each a As String In mdictFilterAccounts.Keys
                                                     If String.Equals(a, sAccountName, StringComparison.InvariantCultureIgnoreCase) = False AndAlso ar.IsInherited Then
                                                         DidGrpHaveAllowPremission = True
                                                     Else
@@ -897,7 +897,7 @@ Partial Public Class BuiltinReports
                                         Next
                                     End If
 
-                                    For Each a As String In fb.Keys
+                                    For Each a As String In mdictFilterAccounts.Keys
                                         If String.Equals(a, sAccountName, StringComparison.InvariantCultureIgnoreCase) And IsListMatchesExactly(GetOrderedSplittedSpecialPermList, AdvancedPermissions, AllSamePerm, SpecialPermNotInList) AndAlso ar.IsInherited Then
                                             DidUserHaveAllowPremission = True
                                         End If
@@ -930,7 +930,7 @@ Partial Public Class BuiltinReports
             ' filter and the account-only block above needs none, so only one of them sets that
             ' flag per call.
             If InheritanceMode <> 3 And NotExactAccount = True And NotExact Then
-                If fb.Count > 0 Then
+                If mdictFilterAccounts.Count > 0 Then
                     If BasicPermissions.Count > 0 Or CommonPermissions.Count > 0 Or AdvancedPermissions.Count > 0 Then
                         ' This reset drops whatever the NotExact permission scan above found for
                         ' the same folder.
@@ -956,7 +956,7 @@ Partial Public Class BuiltinReports
                                         For Each s As String In BasicPermissions
                                             If String.Equals(s, GetOrderedList(0), StringComparison.InvariantCultureIgnoreCase) Then
 
-                                                For Each a As String In fb.Keys
+                                                For Each a As String In mdictFilterAccounts.Keys
                                                     If String.Equals(a, sAccountName, StringComparison.InvariantCultureIgnoreCase) AndAlso ar.IsInherited AndAlso getUserHavePerm.Contains(a) = False Then
                                                         getUserHavePerm.Add(a)
                                                     End If
@@ -978,7 +978,7 @@ Partial Public Class BuiltinReports
                                     If GetOrderedList.Count <= 0 Then
                                         For Each s As String In CommonPermissions
                                             If String.Equals(s, sBasicperm, StringComparison.InvariantCultureIgnoreCase) Then
-                                                For Each a As String In fb.Keys
+                                                For Each a As String In mdictFilterAccounts.Keys
                                                     If String.Equals(a, sAccountName, StringComparison.InvariantCultureIgnoreCase) AndAlso ar.IsInherited AndAlso getUserHavePerm.Contains(a) = False Then
                                                         getUserHavePerm.Add(a)
                                                     End If
@@ -1009,7 +1009,7 @@ Partial Public Class BuiltinReports
                                         Next
                                     End If
 
-                                    For Each a As String In fb.Keys
+                                    For Each a As String In mdictFilterAccounts.Keys
                                         If String.Equals(a, sAccountName, StringComparison.InvariantCultureIgnoreCase) And IsListMatchesExactly(GetOrderedSplittedSpecialPermList, AdvancedPermissions, AllSamePerm, SpecialPermNotInList) AndAlso ar.IsInherited Then
                                             DidUserHaveAllowPremission = True
                                         End If
@@ -1054,7 +1054,7 @@ Partial Public Class BuiltinReports
                         ' enough.
                         If BasicPermissions.Count > 0 Or CommonPermissions.Count > 0 Then
                             If ShowExactAccount Then
-                                If fb.Count = getUserHavePerm.Count Then
+                                If mdictFilterAccounts.Count = getUserHavePerm.Count Then
                                     DidUserHaveDeniedPremission = True
                                 Else
                                     DidUserHaveDeniedPremission = False
@@ -1073,14 +1073,14 @@ Partial Public Class BuiltinReports
             End If
 
             ' This runs before the access type 3 check and before the writer choice below, and
-            ' both of those test fb.Count. OnlyUsers or OnlyGroup therefore makes
+            ' both of those test mdictFilterAccounts.Count. OnlyUsers or OnlyGroup therefore makes
             ' them behave as if no account filter were set.
             If OnlyUsers Or OnlyGroup Then
-                fb.Clear()
+                mdictFilterAccounts.Clear()
             End If
             ' Access type 3 with no filters at all. The flags simply record whether any inherited
             ' rule and any explicit rule exist.
-            If InheritanceMode = 3 AndAlso fb.Count <= 0 AndAlso Not (BasicPermissions.Count > 0 Or CommonPermissions.Count > 0 Or AdvancedPermissions.Count > 0) Then
+            If InheritanceMode = 3 AndAlso mdictFilterAccounts.Count <= 0 AndAlso Not (BasicPermissions.Count > 0 Or CommonPermissions.Count > 0 Or AdvancedPermissions.Count > 0) Then
                 DidWellknownSidHaveAllowPremission = False
                 DidGrpHaveAllowPremission = False
                 For Each ar As FileSystemAccessRule In rules
@@ -1102,7 +1102,7 @@ Partial Public Class BuiltinReports
                     ' DidUserHaveDeniedPremission is True, or NotExact is set and
                     ' DidUserHaveAllowPremission is True, the folder is left out of the report and
                     ' no writer runs.
-                    If (fb.Count > 0 And DidUserHaveDeniedPremission) Or (NotExact And DidUserHaveAllowPremission) Then
+                    If (mdictFilterAccounts.Count > 0 And DidUserHaveDeniedPremission) Or (NotExact And DidUserHaveAllowPremission) Then
                         GoTo exitPR
                     Else
                         SearchAllItemsPermissionFromDictionary(sAus, sAdug, sAdsutr, sAusp, sAgp, sAugp, sAwks, sAcec, sAwkz1, sReportField1, sReportField2, sFolderPath, sReportField4, sReportField5, TYPE_FOLDER, DidGrpHaveAllowPremission, DidWellknownSidHaveAllowPremission, DidUserHaveAllowPremission)
@@ -1112,7 +1112,7 @@ exitPR:
             Else
                 ' An account filter selects SearchForSpecificUsersPermissionFromDictionary, which is not given
                 ' DidUserHaveAllowPremission.
-                If fb.Count > 0 Then
+                If mdictFilterAccounts.Count > 0 Then
                     SearchForSpecificUsersPermissionFromDictionary(sAus, sAdug, sAdsutr, sAusp, sAgp, sAugp, sAwks, sAcec, sAwkz1, sReportField1, sReportField2, sFolderPath, sReportField4, sReportField5, TYPE_FOLDER, DidGrpHaveAllowPremission, DidWellknownSidHaveAllowPremission)
                 Else
                     SearchAllItemsPermissionFromDictionary(sAus, sAdug, sAdsutr, sAusp, sAgp, sAugp, sAwks, sAcec, sAwkz1, sReportField1, sReportField2, sFolderPath, sReportField4, sReportField5, TYPE_FOLDER, DidGrpHaveAllowPremission, DidWellknownSidHaveAllowPremission, DidUserHaveAllowPremission)

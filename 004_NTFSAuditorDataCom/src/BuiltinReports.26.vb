@@ -680,15 +680,15 @@ Partial Public Class BuiltinReports
             ' Account-only filter for levels other than 3. It runs only when no permission filter
             ' is set.
             If InheritanceMode <> 3 Then
-                If NotExactAccount AndAlso fb.Count > 0 AndAlso BasicPermissions.Count <= 0 AndAlso CommonPermissions.Count <= 0 AndAlso AdvancedPermissions.Count <= 0 Then
+                If NotExactAccount AndAlso mdictFilterAccounts.Count > 0 AndAlso BasicPermissions.Count <= 0 AndAlso CommonPermissions.Count <= 0 AndAlso AdvancedPermissions.Count <= 0 Then
                     Dim lsserial As New Dictionary(Of String, List(Of String))
                     For Each acr As FileSystemAccessRule In ace
                         Dim serialadvperm As New List(Of String)
                         TranslateAccountSid(acr.IdentityReference, ServerName, Domain, AccountType, "")
                         ' A lookup tries the lower-case, upper-case and unchanged forms of Domain.
-                        ' Unless fb itself ignores case, a key stored in mixed case
+                        ' Unless mdictFilterAccounts itself ignores case, a key stored in mixed case
                         ' that differs from Domain only by case is not found.
-                        If fb.ContainsKey(Domain.ToLower) Or fb.ContainsKey(Domain.ToUpper) Or fb.ContainsKey(Domain) Then
+                        If mdictFilterAccounts.ContainsKey(Domain.ToLower) Or mdictFilterAccounts.ContainsKey(Domain.ToUpper) Or mdictFilterAccounts.ContainsKey(Domain) Then
                             If lsserial.ContainsKey(Domain.ToLower) = False And lsserial.ContainsKey(Domain.ToUpper) = False And lsserial.ContainsKey(Domain) = False Then
                                 ' The key is stored lower-cased, so the three-form check above
                                 ' still finds it on the next rule.
@@ -701,9 +701,9 @@ Partial Public Class BuiltinReports
                     ' is present. For example, three requested and one found gives True; one
                     ' requested and none found gives False.
                     If ShowExactAccount Then
-                        If fb.Count = lsserial.Count Then
+                        If mdictFilterAccounts.Count = lsserial.Count Then
                             ExactAccountMatch = True
-                        ElseIf fb.Count > 1 And lsserial.Count > 0 Then
+                        ElseIf mdictFilterAccounts.Count > 1 And lsserial.Count > 0 Then
                             ExactAccountMatch = True
                         Else
                             ExactAccountMatch = False
@@ -711,7 +711,7 @@ Partial Public Class BuiltinReports
                     Else
                         ' Otherwise, every requested account must be present.
                         If lsserial.Count > 0 Then
-                            If fb.Count >= 1 And fb.Count = lsserial.Count Then
+                            If mdictFilterAccounts.Count >= 1 And mdictFilterAccounts.Count = lsserial.Count Then
                                 ExactAccountMatch = True
                             Else
                                 ExactAccountMatch = False
@@ -728,7 +728,7 @@ Partial Public Class BuiltinReports
             ' when both ACLSelectAccount and ExactAccount are set; then inherited rules set
             ' mismatchfolderboolean and explicit ones set matchfolder.
             If InheritanceMode = 3 Then
-                If NotExactAccount AndAlso fb.Count > 0 AndAlso BasicPermissions.Count <= 0 AndAlso CommonPermissions.Count <= 0 AndAlso AdvancedPermissions.Count <= 0 Then
+                If NotExactAccount AndAlso mdictFilterAccounts.Count > 0 AndAlso BasicPermissions.Count <= 0 AndAlso CommonPermissions.Count <= 0 AndAlso AdvancedPermissions.Count <= 0 Then
                     Dim serialaccount As New Dictionary(Of String, List(Of String))
                     Dim mismatchfolderboolean As Boolean = False
                     Dim matchfolder As Boolean = False
@@ -737,8 +737,8 @@ Partial Public Class BuiltinReports
                     For Each acr As FileSystemAccessRule In ace
                         Dim serialadvperm As New List(Of String)
                         TranslateAccountSid(acr.IdentityReference, ServerName, Domain, AccountType, "")
-                        If fb.Count > 0 Then
-                            If fb.ContainsKey(Domain.ToLower) Or fb.ContainsKey(Domain.ToUpper) Or fb.ContainsKey(Domain) Then
+                        If mdictFilterAccounts.Count > 0 Then
+                            If mdictFilterAccounts.ContainsKey(Domain.ToLower) Or mdictFilterAccounts.ContainsKey(Domain.ToUpper) Or mdictFilterAccounts.ContainsKey(Domain) Then
                                 If serialaccount.ContainsKey(Domain.ToLower) = False And serialaccount.ContainsKey(Domain.ToUpper) = False And serialaccount.ContainsKey(Domain) = False Then
                                     ' Unlike the block above, the key here keeps the casing of
                                     ' Domain.
@@ -753,7 +753,7 @@ Partial Public Class BuiltinReports
                                     End If
                                 End If
                             ElseIf ACLSelectAccount = True AndAlso NotExactAccount = True Then
-                                For Each lst As String In fb.Keys
+                                For Each lst As String In mdictFilterAccounts.Keys
                                     If acr.IsInherited Then
                                         mismatchfolderboolean = True
                                     Else
@@ -766,7 +766,7 @@ Partial Public Class BuiltinReports
                     ' When every requested account was found, both flags are cleared; otherwise
                     ' they take the values gathered above.
                     If ShowExactAccount = True And NotExactAccount = True Then
-                        If serialaccount.Count = fb.Count Then
+                        If serialaccount.Count = mdictFilterAccounts.Count Then
                             SpecialMatch = False
                             ExplicitMatch = False
                         Else
@@ -796,7 +796,7 @@ Partial Public Class BuiltinReports
             ' Level 3 with both account and permission filters. A requested permission held by a
             ' requested account sets exact, whether the rule is inherited or explicit.
             If InheritanceMode = 3 And NotExactAccount = True And NotExact = True Then
-                If fb.Count > 0 Then
+                If mdictFilterAccounts.Count > 0 Then
                     If BasicPermissions.Count > 0 Or CommonPermissions.Count > 0 Or AdvancedPermissions.Count > 0 Then
                         ExplicitMatch = False
                         SpecialMatch = False
@@ -815,7 +815,7 @@ Partial Public Class BuiltinReports
                                     If alBasicSpecialPerm.Count > 0 Then
                                         For Each arg As String In BasicPermissions
                                             If String.Equals(arg, alBasicSpecialPerm(0), StringComparison.InvariantCultureIgnoreCase) Then
-                                                For Each fa As String In fb.Keys
+                                                For Each fa As String In mdictFilterAccounts.Keys
                                                     If String.Equals(fa, Domain, StringComparison.InvariantCultureIgnoreCase) AndAlso acr.IsInherited Then
                                                         exact = True
                                                     End If
@@ -831,7 +831,7 @@ Partial Public Class BuiltinReports
                                             ' ExplicitMatch is raised in every other case,
                                             ' including when the account does match.
                                             If String.Equals(arg, alBasicSpecialPerm(0), StringComparison.InvariantCultureIgnoreCase) = False Then
-                                                For Each fa As String In fb.Keys
+                                                For Each fa As String In mdictFilterAccounts.Keys
                                                     If String.Equals(fa, Domain, StringComparison.InvariantCultureIgnoreCase) = False AndAlso acr.IsInherited Then
                                                         SpecialMatch = True
                                                     Else
@@ -851,7 +851,7 @@ Partial Public Class BuiltinReports
                                     If alBasicSpecialPerm.Count <= 0 Then
                                         For Each com As String In CommonPermissions
                                             If String.Equals(com, NTFSPerm, StringComparison.InvariantCultureIgnoreCase) Then
-                                                For Each fa As String In fb.Keys
+                                                For Each fa As String In mdictFilterAccounts.Keys
                                                     If String.Equals(fa, Domain, StringComparison.InvariantCultureIgnoreCase) AndAlso acr.IsInherited Then
                                                         exact = True
                                                     End If
@@ -861,7 +861,7 @@ Partial Public Class BuiltinReports
                                                 Next
                                             End If
                                             If String.Equals(com, NTFSPerm, StringComparison.InvariantCultureIgnoreCase) = False Then
-                                                For Each fa As String In fb.Keys
+                                                For Each fa As String In mdictFilterAccounts.Keys
                                                     If String.Equals(fa, Domain, StringComparison.InvariantCultureIgnoreCase) = False AndAlso acr.IsInherited Then
                                                         SpecialMatch = True
                                                     Else
@@ -891,7 +891,7 @@ Partial Public Class BuiltinReports
                                         Next AdvancedAttribute
                                     End If
 
-                                    For Each adv As String In fb.Keys
+                                    For Each adv As String In mdictFilterAccounts.Keys
                                         ' And evaluates both sides, so IsListMatchesExactly runs
                                         ' for every requested account, matching or not.
                                         If String.Equals(adv, Domain, StringComparison.InvariantCultureIgnoreCase) And IsListMatchesExactly(ReceivedAdvancedPermissions, AdvancedPermissions, exactMatch, NotReceivedAdvancedPermissions) AndAlso acr.IsInherited Then
@@ -919,7 +919,7 @@ Partial Public Class BuiltinReports
             ' Other levels with both filters. bof collects the requested accounts that hold a
             ' requested basic or common permission; it decides ExactAccountMatch below.
             If InheritanceMode <> 3 And NotExactAccount = True And NotExact = True Then
-                If fb.Count > 0 Then
+                If mdictFilterAccounts.Count > 0 Then
                     If BasicPermissions.Count > 0 Or CommonPermissions.Count > 0 Or AdvancedPermissions.Count > 0 Then
                         ' Clears any hit found by the permission-only block above, so only this
                         ' combined test counts.
@@ -944,7 +944,7 @@ Partial Public Class BuiltinReports
                                         For Each argument As String In BasicPermissions
                                             If String.Equals(argument, alBasicSpecialPerm(0), StringComparison.InvariantCultureIgnoreCase) Then
 
-                                                For Each basicfolder As String In fb.Keys
+                                                For Each basicfolder As String In mdictFilterAccounts.Keys
                                                     If String.Equals(basicfolder, Domain, StringComparison.InvariantCultureIgnoreCase) AndAlso acr.IsInherited AndAlso bof.Contains(basicfolder) = False Then
                                                         bof.Add(basicfolder)
                                                     End If
@@ -964,7 +964,7 @@ Partial Public Class BuiltinReports
 
                                         For Each comm As String In CommonPermissions
                                             If String.Equals(comm, NTFSPerm, StringComparison.InvariantCultureIgnoreCase) Then
-                                                For Each c As String In fb.Keys
+                                                For Each c As String In mdictFilterAccounts.Keys
                                                     If String.Equals(c, Domain, StringComparison.InvariantCultureIgnoreCase) AndAlso acr.IsInherited AndAlso bof.Contains(c) = False Then
                                                         bof.Add(c)
                                                     End If
@@ -996,7 +996,7 @@ Partial Public Class BuiltinReports
                                         Next AdvancedAttribute
                                     End If
 
-                                    For Each adv As String In fb.Keys
+                                    For Each adv As String In mdictFilterAccounts.Keys
                                         If String.Equals(adv, Domain, StringComparison.InvariantCultureIgnoreCase) And IsListMatchesExactly(ReceivedAdvancedPermissions, AdvancedPermissions, exactMatch, NotReceivedAdvancedPermissions) AndAlso acr.IsInherited Then
                                             exact = True
                                         End If
@@ -1041,7 +1041,7 @@ Partial Public Class BuiltinReports
                         ' the account-only block above cannot have run.
                         If BasicPermissions.Count > 0 Or CommonPermissions.Count > 0 Then
                             If ShowExactAccount Then
-                                If fb.Count = bof.Count Then
+                                If mdictFilterAccounts.Count = bof.Count Then
                                     ExactAccountMatch = True
                                 Else
                                     ExactAccountMatch = False
@@ -1062,16 +1062,16 @@ Partial Public Class BuiltinReports
 
 
             ' This clears a class-level list. The account filter has already been applied for this
-            ' file, but the clear changes the dispatch below (no fb path) and every
+            ' file, but the clear changes the dispatch below (no mdictFilterAccounts path) and every
             ' later call that reads the list.
             If OnlyUsers = True Or OnlyGroup = True Then
-                fb.Clear()
+                mdictFilterAccounts.Clear()
             End If
 
             ' Level 3 with no filters at all: the flags only say whether the file has any
             ' inherited or any explicit rule.
             If InheritanceMode = 3 Then
-                If fb.Count <= 0 Then
+                If mdictFilterAccounts.Count <= 0 Then
                     If BasicPermissions.Count <= 0 AndAlso CommonPermissions.Count <= 0 AndAlso AdvancedPermissions.Count <= 0 Then
                         ExplicitMatch = False
                         SpecialMatch = False
@@ -1094,7 +1094,7 @@ Partial Public Class BuiltinReports
                     ' When the account filter matched (with a non-empty account list) or the
                     ' permission filter set exact, nothing is passed on for this file.
                     ' SearchAllItemsPermissionFromDictionary is called only when neither holds.
-                    If (fb.Count > 0 And ExactAccountMatch) Or (NotExact = True And exact = True) Then
+                    If (mdictFilterAccounts.Count > 0 And ExactAccountMatch) Or (NotExact = True And exact = True) Then
 
                     Else
                         SearchAllItemsPermissionFromDictionary(UserList, UserAllowInclusionList, UserAllowExclusionList, GroupList, GroupAllowInclusionList, GroupAllow, SpecialList, SpecialAllowInclusionList, SpecialAllow, UN, DN, FilePath, FolderPermission, ComputerName, TYPE_FILE, SpecialMatch, ExplicitMatch, exact)
@@ -1105,7 +1105,7 @@ Partial Public Class BuiltinReports
             Else
 
                 ' The account-list path does not receive exact.
-                If fb.Count > 0 Then
+                If mdictFilterAccounts.Count > 0 Then
                     SearchForSpecificUsersPermissionFromDictionary(UserList, UserAllowInclusionList, UserAllowExclusionList, GroupList, GroupAllowInclusionList, GroupAllow, SpecialList, SpecialAllowInclusionList, SpecialAllow, UN, DN, FilePath, FolderPermission, ComputerName, TYPE_FILE, SpecialMatch, ExplicitMatch)
                 Else
                     SearchAllItemsPermissionFromDictionary(UserList, UserAllowInclusionList, UserAllowExclusionList, GroupList, GroupAllowInclusionList, GroupAllow, SpecialList, SpecialAllowInclusionList, SpecialAllow, UN, DN, FilePath, FolderPermission, ComputerName, TYPE_FILE, SpecialMatch, ExplicitMatch, exact)

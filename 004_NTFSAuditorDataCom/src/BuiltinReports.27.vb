@@ -508,7 +508,7 @@ Partial Public Class BuiltinReports
         Try
             ' An exception anywhere in this loop ends it for every remaining trustee, not just the
             ' current one. That includes a malformed SID string at New SecurityIdentifier.
-            For Each TrusteeSid As String In fb.Keys
+            For Each TrusteeSid As String In mdictFilterAccounts.Keys
                 Dim strAccountSid As String = String.Empty
                 Dim strAccountName As String = String.Empty
                 Dim strAccounttype As String = String.Empty
@@ -516,9 +516,9 @@ Partial Public Class BuiltinReports
                 Dim LsAccountsIds As New List(Of String)
                 Dim dummystr As String = String.Empty
                 dummystr = TrusteeSid
-                ' Every key comes from fb.Keys, so TryGetValue always finds it. A Nothing value
+                ' Every key comes from mdictFilterAccounts.Keys, so TryGetValue always finds it. A Nothing value
                 ' stored for the key would throw at Count and end the loop.
-                fb.TryGetValue(TrusteeSid, LsAccountsIds)
+                mdictFilterAccounts.TryGetValue(TrusteeSid, LsAccountsIds)
                 ' Both modes try the list's first item and then AccountDomainName, but only when
                 ' the list has entries. Interactive runs with NotExactAccount also try
                 ' AccountDomainName for a trustee whose list is empty.

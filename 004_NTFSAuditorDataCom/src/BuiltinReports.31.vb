@@ -90,11 +90,11 @@ Partial Public Class BuiltinReports
                 InheritanceType = BuiltinReports.SAME_AS_PARENT
                 ExcInh = BuiltinReports.SAME_AS_PARENT
                 NotifyPropagateInh = BuiltinReports.YES
-                If fb.Count > 0 Then
+                If mdictFilterAccounts.Count > 0 Then
                     If ACEType = "ACL" Then
                         GoTo PopulateDBWithBasicAccounts
                     End If
-                    If iMWy Then
+                    If mblnSelectedAccountsFound Then
                         ' The lookup's result is not checked here; the record is written whichever
                         ' way it goes.
                         CheckAccountInMainTable(MainTable, Username, strShareName, strShareFolderName, strFilePath, strServerName, ObjectType, "")
@@ -103,19 +103,19 @@ Partial Public Class BuiltinReports
 
                         GetSelectedAccountsFromDB(ACEType, strShareUNCPath, MainTable, mstrPermissionTable)
 
-                        ' iMWy is read again after the call, so the value it holds once the call
+                        ' mblnSelectedAccountsFound is read again after the call, so the value it holds once the call
                         ' returns decides whether this path is recorded.
-                        If iMWy Then
+                        If mblnSelectedAccountsFound Then
                             CheckAccountInMainTable(MainTable, Username, strShareName, strShareFolderName, strFilePath, strServerName, ObjectType, "")
                             PopulateDBWithBasicAccounts(ExcInh, strShareName, strShareFolderName, strFilePath, Username, InheritanceType, "", "", NotifyPropagateInh, ObjectType)
                         End If
                     End If
                     ' Leaving here keeps the label block below from writing a second record. If
-                    ' iMWy is still False after the database call, nothing is recorded for this
+                    ' mblnSelectedAccountsFound is still False after the database call, nothing is recorded for this
                     ' path.
                     Exit Sub
                 End If
-' Reached two ways: by falling through when fb is empty, or by the jump above when ACEType is
+' Reached two ways: by falling through when mdictFilterAccounts is empty, or by the jump above when ACEType is
 ' "ACL". Either way the account lookup runs first, and the same-as-parent record is written
 ' whether or not the lookup finds the account.
 PopulateDBWithBasicAccounts:

@@ -9,7 +9,7 @@ Partial Public Class BuiltinReports
 
 #Region "Variables"
 
-    Private gh As New Dictionary(Of String, MemberShipInformation)
+    Private mdictMembershipAccounts As New Dictionary(Of String, MemberShipInformation)
 
 #End Region
 
@@ -330,15 +330,15 @@ Partial Public Class BuiltinReports
 
                     If Not String.IsNullOrEmpty(ReportId) Then
                         If String.Equals(ReportId, "Report222", StringComparison.InvariantCultureIgnoreCase) Then
-                            ' iMWy is checked again after GetSelectedAccountsFromDB. For
-                            ' Report222 a row is written only if iMWy is True at one of the
+                            ' mblnSelectedAccountsFound is checked again after GetSelectedAccountsFromDB. For
+                            ' Report222 a row is written only if mblnSelectedAccountsFound is True at one of the
                             ' two checks.
-                            If iMWy Then
+                            If mblnSelectedAccountsFound Then
                                 StoreFolderProperties(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", strIsInherited, False)
                                 WriteReportData(mstrPermissionTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strIsInherited, strApplyTo, strIsIncludeSubfolder, strNTFSPermission, strAce, "", "", "", "", "", "", False, "")
                             Else
                                 GetSelectedAccountsFromDB(ReportId, strShareUNCPath, MainTable, mstrPermissionTable)
-                                If iMWy Then
+                                If mblnSelectedAccountsFound Then
                                     StoreFolderProperties(MainTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strFolderOwner, "", strIsInherited, False)
                                     WriteReportData(mstrPermissionTable, strShareName, strShareFolderName, shareFolderCheck, strSharePath, strIsInherited, strApplyTo, strIsIncludeSubfolder, strNTFSPermission, strAce, "", "", "", "", "", "", False, "")
                                 End If
@@ -411,7 +411,7 @@ Partial Public Class BuiltinReports
             strTempServerName = GetServerNameFromUNCPath(strFolderPath)
             dirSecurity = System.IO.Directory.GetAccessControl(strFolderPath)
 
-            eq = strFolderPath
+            mstrCurrentFolder = strFolderPath
 
 
             If Me.ExcludeInheritance Then
@@ -545,7 +545,7 @@ Partial Public Class BuiltinReports
                 If Not String.IsNullOrEmpty(strUserDomain) Then
                     ' Keys are stored uppercased at the Add below, so the lookup scans with a
                     ' case-insensitive compare instead of indexing with the raw domain name.
-                    For Each objDomainEntry As KeyValuePair(Of String, DomainDCInfo) In gf
+                    For Each objDomainEntry As KeyValuePair(Of String, DomainDCInfo) In mdictDomainControllers
                         If String.Equals(objDomainEntry.Key, strUserDomain, StringComparison.InvariantCultureIgnoreCase) Then
                             objDomainInfo = objDomainEntry.Value
                             Exit For
@@ -563,12 +563,12 @@ Partial Public Class BuiltinReports
                         ' duplicate key, which would throw. Only a found controller is cached,
                         ' so an unresolved domain is looked up and logged again on every later
                         ' ACE.
-                        SyncLock gf
+                        SyncLock mdictDomainControllers
                             GetDomainControllerInfo(strUserDomain, obj, strDCName, strUserName, strPassword, blnIsHasRights)
                             If strDCName = String.Empty Then
                                 WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "ProcessUserAndGroupsFromAceList")
-                            ElseIf Not gf.ContainsKey(strUserDomain.ToUpper()) Then
-                                gf.Add(strUserDomain.ToUpper(), New DomainDCInfo() With {.DomainName = strUserDomain, .DCName = strDCName, .UserName = strUserName, .Password = strPassword, .IsHasRights = blnIsHasRights})
+                            ElseIf Not mdictDomainControllers.ContainsKey(strUserDomain.ToUpper()) Then
+                                mdictDomainControllers.Add(strUserDomain.ToUpper(), New DomainDCInfo() With {.DomainName = strUserDomain, .DCName = strDCName, .UserName = strUserName, .Password = strPassword, .IsHasRights = blnIsHasRights})
                             End If
                         End SyncLock
 
@@ -631,8 +631,8 @@ Partial Public Class BuiltinReports
             ' account is the one kept.
             If Me.IncludeMembership And Not strAccountName = UNKNOWN_ACCOUNT Then
                 sbMembership.Length = 0
-                If Not gh.ContainsKey(strAccountName) Then
-                    gh.Add(strAccountName, New MemberShipInformation() With {.strSidValue = strAccountName, .strShareName = strShareFolderName, .objType = objType, .ServerName = strTempServerName})
+                If Not mdictMembershipAccounts.ContainsKey(strAccountName) Then
+                    mdictMembershipAccounts.Add(strAccountName, New MemberShipInformation() With {.strSidValue = strAccountName, .strShareName = strShareFolderName, .objType = objType, .ServerName = strTempServerName})
                 End If
             End If
 

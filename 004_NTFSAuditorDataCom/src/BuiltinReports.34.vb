@@ -94,7 +94,7 @@ Partial Public Class BuiltinReports
                     dsResult = New DataSet()
                     daOleDb.Fill(dsResult, "ResultTable")
                     If (dsResult.Tables("ResultTable").Rows.Count > 0) Then
-                        iMWy = True
+                        mblnSelectedAccountsFound = True
                     End If
 
                     NTFSSecurityManagementSuiteCommon.mGlob.CloseConnection(oleDbConn)
@@ -105,7 +105,7 @@ Partial Public Class BuiltinReports
                     dsResult = New DataSet()
                     daSql.Fill(dsResult, "ResultTable")
                     If (dsResult.Tables("ResultTable").Rows.Count > 0) Then
-                        iMWy = True
+                        mblnSelectedAccountsFound = True
                     End If
                     CloseSQLConnection(sqlConn, False)
                 End If

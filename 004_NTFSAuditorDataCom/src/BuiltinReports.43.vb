@@ -72,8 +72,8 @@ Partial Public Class BuiltinReports
         Dim strGroupName As String = String.Empty
         Dim strDomain As String = String.Empty
         Dim objParentEntry As DirectoryEntry = Nothing
-        ' Only the last path segment of eq is shown in the progress text.
-        Me.ShowDetailedProgressTrack(mstrRootFolder, "Enumerating group members from " & strObjectName & " in " & Path.GetFileName(eq) & " folder", "", False, True)
+        ' Only the last path segment of mstrCurrentFolder is shown in the progress text.
+        Me.ShowDetailedProgressTrack(mstrRootFolder, "Enumerating group members from " & strObjectName & " in " & Path.GetFileName(mstrCurrentFolder) & " folder", "", False, True)
         strGroupName = strObjectName
         ' The Contains checks are case-sensitive, and Replace removes every occurrence. For
         ' example, "BUILTIN\Administrators" becomes "Administrators", and "SRV\Admins" on server

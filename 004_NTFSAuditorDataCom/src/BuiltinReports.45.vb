@@ -104,7 +104,7 @@ Partial Public Class BuiltinReports
     End Sub
 
     ''' <summary>
-    ''' For each gh entry, writes the accounts returned by GetMemberShipInformation into [Member
+    ''' For each mdictMembershipAccounts entry, writes the accounts returned by GetMemberShipInformation into [Member
     ''' of]. The update hits every row of strTableName with the same SecShareName and a [User
     ''' Name] equal to strSidValue.
     ''' </summary>
@@ -120,8 +120,8 @@ Partial Public Class BuiltinReports
         Dim DictEnumerator As Dictionary(Of String, MemberShipInformation).Enumerator
         Dim MemberOfEnumerator As List(Of String).Enumerator
         Try
-            ' With an empty gh, no connection is opened and nothing is updated.
-            If gh.Count > 0 Then
+            ' With an empty mdictMembershipAccounts, no connection is opened and nothing is updated.
+            If mdictMembershipAccounts.Count > 0 Then
                 MembersList = New List(Of String)()
                 MemberOftext = New StringBuilder()
                 MemberOfQueryStr = ""
@@ -135,7 +135,7 @@ Partial Public Class BuiltinReports
 
                 If bln Then
                     Try
-                        DictEnumerator = gh.GetEnumerator()
+                        DictEnumerator = mdictMembershipAccounts.GetEnumerator()
                         Dim Currentrow As MemberShipInformation
 
                         While DictEnumerator.MoveNext()
@@ -192,7 +192,7 @@ Partial Public Class BuiltinReports
                                 End If
                             Catch ex As Exception
                                 ' A failed update is logged and the loop goes on with the next
-                                ' gh entry.
+                                ' mdictMembershipAccounts entry.
                                 WriteToLog(Err.Number, ex.Message, "Built-in Reports", "GetListedMemberShipInformation-UpdateQuery")
                             End Try
                         End While
@@ -385,9 +385,9 @@ Partial Public Class BuiltinReports
                 '\\AD023
                 If Not String.IsNullOrEmpty(ReportId) Then
                     If String.Equals(ReportId, "Report223", StringComparison.InvariantCultureIgnoreCase) Then
-                        ' For Report223, rows are stored only while iMWy is True. If iMWy is
-                        ' False here, GetSelectedAccountsFromDB runs and iMWy is tested again.
-                        If iMWy Then
+                        ' For Report223, rows are stored only while mblnSelectedAccountsFound is True. If mblnSelectedAccountsFound is
+                        ' False here, GetSelectedAccountsFromDB runs and mblnSelectedAccountsFound is tested again.
+                        If mblnSelectedAccountsFound Then
                             StoreFileProperties(MainTable,
                       ServerName,
                       ObjShare,
@@ -413,7 +413,7 @@ Partial Public Class BuiltinReports
                               strShareUNCPath,
                               MainTable,
                               mstrPermissionTable)
-                            If iMWy Then
+                            If mblnSelectedAccountsFound Then
                                 StoreFileProperties(MainTable,
                            ServerName,
                            ObjShare,

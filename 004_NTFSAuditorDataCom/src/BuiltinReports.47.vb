@@ -335,10 +335,10 @@ Partial Public Class BuiltinReports
 
         Try
             strServerName = servername
-            ' AssignedServerName and eq are shared fields overwritten for every ACE. eq is the
+            ' AssignedServerName and mstrCurrentFolder are shared fields overwritten for every ACE. mstrCurrentFolder is the
             ' path shown in the progress text of GetMemberShipInformation.
             AssignedServerName = strServerName
-            eq = folderpath
+            mstrCurrentFolder = folderpath
 
             'To get account name , account type 
             strExpressionNotPermitted = String.Empty
@@ -380,7 +380,7 @@ Partial Public Class BuiltinReports
                     ' "contoso" finds "CONTOSO". This search runs outside the lock, so a domain
                     ' can be missed here and then added by another caller before the lock is
                     ' taken.
-                    For Each objitem As KeyValuePair(Of String, DomainDCInfo) In gf
+                    For Each objitem As KeyValuePair(Of String, DomainDCInfo) In mdictDomainControllers
                         If String.Equals(objitem.Key, domainuser, StringComparison.InvariantCultureIgnoreCase) Then
                             objDomainDCInfo = objitem.Value
                             Exit For
@@ -393,7 +393,7 @@ Partial Public Class BuiltinReports
                         Password = objDomainDCInfo.Password
                         HasRights = objDomainDCInfo.IsHasRights
                     Else
-                        SyncLock gf
+                        SyncLock mdictDomainControllers
                             Call GetDomainControllerInfo(domainuser, obj, DCName, UserName, Password, HasRights)
                             If DCName = String.Empty Then
                                 WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "ProcessFileAceList")
@@ -402,8 +402,8 @@ Partial Public Class BuiltinReports
                                 ' throws on a duplicate key. When no domain controller is found,
                                 ' nothing is cached, so the next user from that domain repeats
                                 ' ReadADDetails and logs the warning again.
-                                If gf.ContainsKey(domainuser.ToUpper()) = False Then
-                                    gf.Add(domainuser.ToUpper(), New DomainDCInfo With {.DomainName = domainuser, .DCName = DCName, .UserName = UserName, .Password = Password, .IsHasRights = HasRights})
+                                If mdictDomainControllers.ContainsKey(domainuser.ToUpper()) = False Then
+                                    mdictDomainControllers.Add(domainuser.ToUpper(), New DomainDCInfo With {.DomainName = domainuser, .DCName = DCName, .UserName = UserName, .Password = Password, .IsHasRights = HasRights})
                                 End If
                             End If
                         End SyncLock
@@ -462,8 +462,8 @@ Partial Public Class BuiltinReports
                 ' When membership is included, this cell stays empty for the row. It is filled
                 ' only with "Option not selected" when the option is off.
                 sbFileSecurityDescTemp.Length = 0
-                If Not gh.ContainsKey(strObjectSIDValue) Then
-                    gh.Add(strObjectSIDValue, New MemberShipInformation With {.strSidValue = strObjectSIDValue, .strShareName = sharename, .objType = objectType, .ServerName = strServerName})
+                If Not mdictMembershipAccounts.ContainsKey(strObjectSIDValue) Then
+                    mdictMembershipAccounts.Add(strObjectSIDValue, New MemberShipInformation With {.strSidValue = strObjectSIDValue, .strShareName = sharename, .objType = objectType, .ServerName = strServerName})
                 End If
 
             End If
@@ -579,7 +579,7 @@ Partial Public Class BuiltinReports
         Try
             ' The folder shown is the last path handled by ProcessACE, not one passed to this
             ' method.
-            ShowDetailedProgressTrack(mstrRootFolder, "Enumerating group membership from " & strObjectName & " in " & Path.GetFileName(eq) & " folder", "", False, True)
+            ShowDetailedProgressTrack(mstrRootFolder, "Enumerating group membership from " & strObjectName & " in " & Path.GetFileName(mstrCurrentFolder) & " folder", "", False, True)
 
             If objType = mGlob.ObjectType.User Then
                 'To check whether the name is Local or Domain 

@@ -809,9 +809,9 @@ Partial Public Class BuiltinReports
                 End If
             Next
             ' Output happens only after every rule has been read, so a rule that throws partway
-            ' through the loop leaves no report for this folder. A non-empty fb selects the
+            ' through the loop leaves no report for this folder. A non-empty mdictFilterAccounts selects the
             ' per-principal-class report; otherwise the per-column report is used.
-            If fb.Count > 0 Then
+            If mdictFilterAccounts.Count > 0 Then
                 ' Both report methods take the nine dictionaries by position in the same order:
                 ' users, groups, then well-known accounts, each as set, InterpretAccessMaskBasicRights text, then
                 ' GetAceRights text.

@@ -4,7 +4,7 @@ Imports System.Text
 Partial Public Class BuiltinReports
 
     ''' <summary>
-    ''' Walks every SID in fb and resolves it. For each resolved user, group/alias or well-known
+    ''' Walks every SID in mdictFilterAccounts and resolves it. For each resolved user, group/alias or well-known
     ''' account found in the matching Sid dictionary, it runs the audit search against that
     ''' type's permission dictionaries. The whole loop sits in one Try, so an exception for one
     ''' account ends the loop for all remaining accounts and is logged once.
@@ -20,7 +20,7 @@ Partial Public Class BuiltinReports
         Dim tempstrFolderid As String = String.Empty
         Dim SIDMapSidToPrincipal As SecurityIdentifier
         Try
-            For Each currentSID As String In fb.Keys
+            For Each currentSID As String In mdictFilterAccounts.Keys
                 Dim PrincipaDomainAccountName As String = String.Empty
                 Dim strPrincipalname As String = String.Empty
                 Dim strPrincipaltype As String = String.Empty
@@ -28,9 +28,9 @@ Partial Public Class BuiltinReports
                 Dim BaseSecurityList As List(Of String) = New List(Of String)()
                 Dim objCurrentSid As String = String.Empty
                 objCurrentSid = currentSID
-                ' The key comes from fb.Keys, so TryGetValue always finds it; a Nothing list
+                ' The key comes from mdictFilterAccounts.Keys, so TryGetValue always finds it; a Nothing list
                 ' would make Count throw and end the loop.
-                fb.TryGetValue(currentSID, BaseSecurityList)
+                mdictFilterAccounts.TryGetValue(currentSID, BaseSecurityList)
                 If IsInteractive <> "Y" Then
                     ' With an empty list no lookup is made, PrincipaDomainAccountName stays
                     ' empty and the account is logged as untranslated.
@@ -68,7 +68,7 @@ Partial Public Class BuiltinReports
                 Else
                     WriteToLog(Err.Number, "Unable to translate the account" + Space(1) + objCurrentSid + Space(1) + "on" + Space(1) + strServerName, "Built-in Reports", "SearchForSpecificUsersPermissionFromDictionary")
                 End If
-                ' Only accounts whose resolved name equals the fb key, ignoring case, are
+                ' Only accounts whose resolved name equals the mdictFilterAccounts key, ignoring case, are
                 ' searched. When GetAccountSid returns nothing, strPrincipalname stays empty,
                 ' so the comparison fails for any non-empty key.
                 If String.Equals(objCurrentSid, strPrincipalname, StringComparison.InvariantCultureIgnoreCase) Then
@@ -76,7 +76,7 @@ Partial Public Class BuiltinReports
                     ' entry. "Group" and "Alias" share the group dictionaries.
                     Select Case strPrincipaltype
                         Case "User"
-                            ' Membership is checked by the resolved SID, not by the fb key.
+                            ' Membership is checked by the resolved SID, not by the mdictFilterAccounts key.
                             If UserSidDict.ContainsKey(PrincipaDomainAccountName) Then
                                 ' With advanced permissions selected, the 13-argument overload
                                 ' of SearchAuditEntriesForPrincipalPermissions is called,

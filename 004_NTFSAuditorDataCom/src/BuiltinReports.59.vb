@@ -259,8 +259,8 @@ Partial Public Class BuiltinReports
             StrServer = GetServerNameFromUNCPath(folderName)
             AssignedServerName = StrServer
             dirsecurity = Directory.GetAccessControl(folderName)
-            ' eq holds the folder currently being scanned in a field shared by the whole instance.
-            eq = folderName
+            ' mstrCurrentFolder holds the folder currently being scanned in a field shared by the whole instance.
+            mstrCurrentFolder = folderName
             ' Without inheritance only explicit rules are read. Identities come back as
             ' SecurityIdentifier values, so the rules are not translated to account names here.
             If ExcludeInheritance Then

@@ -126,7 +126,7 @@ Partial Public Class BuiltinReports
                 gg.Add(objGroupMember)
             ElseIf (id = ObjectType.User) Then
                 If Not String.IsNullOrEmpty(strAssLocation) Then
-                    For Each strOU As KeyValuePair(Of String, DomainDCInfo) In gf
+                    For Each strOU As KeyValuePair(Of String, DomainDCInfo) In mdictDomainControllers
                         If String.Equals(strOU.Key, strAssLocation, StringComparison.InvariantCultureIgnoreCase) Then
                             objDomain = strOU.Value
                             Exit For
@@ -141,7 +141,7 @@ Partial Public Class BuiltinReports
                         ' The cache is read without the lock, so the key is checked again inside
                         ' it. Another caller may have added the same domain since that lookup, and
                         ' Dictionary.Add throws on a duplicate key.
-                        SyncLock (gf)
+                        SyncLock (mdictDomainControllers)
                             GetDomainControllerInfo(strAssLocation, strOUContent, strDCName, strUserName, strUserPAssword, IsHasOperation)
 
                             ' When no domain controller is found, the failure is only logged and
@@ -153,8 +153,8 @@ Partial Public Class BuiltinReports
                             Else
                                 ' Keys are stored upper-cased; the lookup above compares them
                                 ' ignoring case.
-                                If Not gf.ContainsKey((strAssLocation).ToUpper()) Then
-                                    gf.Add((strAssLocation).ToUpper(), New DomainDCInfo() With {
+                                If Not mdictDomainControllers.ContainsKey((strAssLocation).ToUpper()) Then
+                                    mdictDomainControllers.Add((strAssLocation).ToUpper(), New DomainDCInfo() With {
                                                .DomainName = strAssLocation,
                                                .DCName = strDCName,
                                                .UserName = strUserName,

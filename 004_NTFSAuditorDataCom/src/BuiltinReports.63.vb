@@ -9,7 +9,7 @@ Partial Public Class BuiltinReports
 
 #End Region
 
-    Private fo As Dictionary(Of String, List(Of String))
+    Private mdictExceptionalPermissions As Dictionary(Of String, List(Of String))
 
     ''' <summary>
     ''' Stores one report row per explicit permission entry on strPath, expanding group members when
@@ -61,7 +61,7 @@ Partial Public Class BuiltinReports
             strServerNameNew = GetServerNameFromUNCPath(strPath)
             AssignedServerName = strServerNameNew
 
-            eq = strPath
+            mstrCurrentFolder = strPath
 
             'Get the access control list
             objFileSecurity = System.IO.Directory.GetAccessControl(strPath)
@@ -264,11 +264,11 @@ Partial Public Class BuiltinReports
                     Next
                 End If
 
-                ' When fo has keys, a row is written only for an account matching a key, ignoring
-                ' case. Entries for other accounts produce no row. When fo is empty, every entry
+                ' When mdictExceptionalPermissions has keys, a row is written only for an account matching a key, ignoring
+                ' case. Entries for other accounts produce no row. When mdictExceptionalPermissions is empty, every entry
                 ' is written.
-                If fo.Count > 0 Then
-                    For Each key As String In fo.Keys
+                If mdictExceptionalPermissions.Count > 0 Then
+                    For Each key As String In mdictExceptionalPermissions.Keys
                         If String.Equals(key, strAccResolvedFrom, StringComparison.InvariantCultureIgnoreCase) Then
                             If IncludeMember Then
                                 ' One row is stored per member. With no members, a single row is

@@ -175,7 +175,7 @@ Partial Public Class BuiltinReports
             End If
             strVulnerabilitiesServerPath = GetServerNameFromUNCPath(strPathName)
             AssignedServerName = strVulnerabilitiesServerPath
-            eq = strPathName
+            mstrCurrentFolder = strPathName
             objDirectorySecurity = Directory.GetAccessControl(strPathName)
             GetRemainingPath(strPathName, strReportFolderPath)
 

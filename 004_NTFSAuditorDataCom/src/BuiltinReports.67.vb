@@ -67,7 +67,7 @@ Partial Public Class BuiltinReports
             ' AssignedServerName has to be set here, because the row write below passes it instead
             ' of the local server name.
             AssignedServerName = strServerName
-            eq = strObjectPath
+            mstrCurrentFolder = strObjectPath
             ' Throws when the folder is missing or unreadable, which skips straight to the log
             ' entry, so no rows are written for that folder.
             aclObjectSecurity = Directory.GetAccessControl(strObjectPath)
@@ -235,7 +235,7 @@ Partial Public Class BuiltinReports
                 If mblnStopRequested = False Then
                     strSerMName = GetServerNameFromUNCPath(varShareFoldersList(intCnt))
                     strShareUNCPath = CStr(varShareFoldersList(intCnt))
-                    fo = GetExceptionalPermissions4DenyAccess(ReportId)
+                    mdictExceptionalPermissions = GetExceptionalPermissions4DenyAccess(ReportId)
                     ' These shared settings must be assigned before the traversal call, because
                     ' the traversal reads them rather than taking them as parameters.
                     IncludeUpto = varEnumIncludeUptoList(intCnt)

@@ -85,7 +85,7 @@ Partial Public Class BuiltinReports
 
             strServerName = GetServerNameFromUNCPath(argShareFolderName)
             AssignedServerName = strServerName
-            eq = argShareFolderName
+            mstrCurrentFolder = argShareFolderName
 
             Directory = System.IO.Directory.GetAccessControl(argShareFolderName)
             GetInitialPath(argShareFolderName, Plevel)
@@ -275,11 +275,11 @@ Partial Public Class BuiltinReports
                     ExceptionalPermission = sb.ToString
                     ExceptionalPermission = ExceptionalPermission.Trim()
 
-                    ' A non-empty fo restricts reporting to accounts whose key matches, ignoring
-                    ' case. An empty fo checks every account. Exit For stops at the first matching
+                    ' A non-empty mdictExceptionalPermissions restricts reporting to accounts whose key matches, ignoring
+                    ' case. An empty mdictExceptionalPermissions checks every account. Exit For stops at the first matching
                     ' key.
-                    If fo.Count > 0 Then
-                        For Each fsKey As String In fo.Keys
+                    If mdictExceptionalPermissions.Count > 0 Then
+                        For Each fsKey As String In mdictExceptionalPermissions.Keys
                             If String.Equals(fsKey, strUnResolvedSIDValue, StringComparison.InvariantCultureIgnoreCase) = True Then
                                 ' Full Control must be the whole text, ignoring case. Delete and
                                 ' Modify match anywhere in the text, and that check is
@@ -419,7 +419,7 @@ Partial Public Class BuiltinReports
                     IncludeOnlyon = varEnumIncludeOnlyonList(varCount)
                     Subfolderlevel = varSubFolderlevelList(varCount)
                     ' The account filter is reloaded for every share from ReportId.
-                    fo = GetExceptionalPermissions4DenyAccess(ReportId)
+                    mdictExceptionalPermissions = GetExceptionalPermissions4DenyAccess(ReportId)
                     GetVulnerabilitiesSubFolderForDenyAccess(currentServerName,
                                                 varShareFoldersList(varCount),
                                                 varEnumShareFolderslevel(varCount),

@@ -23,7 +23,7 @@ Partial Public Class BuiltinReports
     ''' <summary>
     ''' For Report224, rows for folders that match their parent are written only while this is True.
     ''' </summary>
-    Private iMWy As Boolean
+    Private mblnSelectedAccountsFound As Boolean
 
     ''' <summary>
     ''' Entries waiting to be expanded by the two GetListedMemberInformation methods.
@@ -445,17 +445,17 @@ Partial Public Class BuiltinReports
 
                         If (Not String.IsNullOrEmpty(ReportId)) Then
 
-                            ' For Report224, rows are written only while iMWy is True. If it is
+                            ' For Report224, rows are written only while mblnSelectedAccountsFound is True. If it is
                             ' False, GetSelectedAccountsFromDB is run for strShareUNCPath and the flag is
                             ' checked once more. The report id comparison ignores case.
                             If String.Equals(ReportId, "Report224", StringComparison.InvariantCultureIgnoreCase) Then
 
-                                If (iMWy = True) Then
+                                If (mblnSelectedAccountsFound = True) Then
                                     StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
                                     StoreFolderSecurity(mstrPermissionTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
                                 Else
                                     GetSelectedAccountsFromDB(ReportId, strShareUNCPath, MainTable, mstrPermissionTable)
-                                    If (iMWy = True) Then
+                                    If (mblnSelectedAccountsFound = True) Then
                                         StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
                                         StoreFolderSecurity(mstrPermissionTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
 
@@ -562,12 +562,12 @@ Partial Public Class BuiltinReports
 
                             If String.Equals(ReportId, "Report224", StringComparison.InvariantCultureIgnoreCase) Then
 
-                                If (iMWy = True) Then
+                                If (mblnSelectedAccountsFound = True) Then
                                     StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
                                     StoreFolderSecurity(mstrPermissionTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
                                 Else
                                     GetSelectedAccountsFromDB(ReportId, strShareUNCPath, MainTable, mstrPermissionTable)
-                                    If (iMWy = True) Then
+                                    If (mblnSelectedAccountsFound = True) Then
                                         StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", strInheritedPermission, False)
                                         StoreFolderSecurity(mstrPermissionTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strInheritedPermission, strParentPermission, strInherited, strAccessType, strAccountType, "", "", "", False, "", strAccountType)
 

@@ -142,7 +142,7 @@ Partial Public Class BuiltinReports
 
     ''' <summary>
     ''' Reads the folder's ACL and groups the rights of each SID by account type. It then adds the
-    ''' accounts listed in fo that resolve, and passes everything to oe. Errors are only logged.
+    ''' accounts listed in mdictExceptionalPermissions that resolve, and passes everything to oe. Errors are only logged.
     ''' </summary>
     Private Sub RBpCXZ(ByRef strShareName As String, ByRef strServer As String, ByRef strFolderPath As String, ByRef strServerName As String, ByRef strPath As String, strDomainName As String)
         Dim dictGroupPermissions As Dictionary(Of String, String)
@@ -181,7 +181,7 @@ Partial Public Class BuiltinReports
             End If
             pstrServerName = GetServerNameFromUNCPath(strFolderPath)
             Me.AssignedServerName = pstrServerName
-            eq = strFolderPath
+            mstrCurrentFolder = strFolderPath
             ksecurity = System.IO.Directory.GetAccessControl(strFolderPath)
             If Me.ExcludeInheritance Then
                 aclList = ksecurity.GetAccessRules(True, False, GetType(System.Security.Principal.SecurityIdentifier))
@@ -441,10 +441,10 @@ Partial Public Class BuiltinReports
 
                 End If
             Next
-            ' Accounts in fo are resolved by name. The first list entry, if not empty, is tried as
+            ' Accounts in mdictExceptionalPermissions are resolved by name. The first list entry, if not empty, is tried as
             ' the second argument to GetAccountSid, then strServerName. An account is added only
             ' if its SID translates back to the same name, compared case-insensitively.
-            For Each strKey As String In fo.Keys
+            For Each strKey As String In mdictExceptionalPermissions.Keys
                 Dim strAllowedAceListAccount As String
                 Dim strGroupSID As String = String.Empty
                 Dim strAceAccount As String = String.Empty
@@ -455,7 +455,7 @@ Partial Public Class BuiltinReports
 
                 strAllowedAceListAccount = strKey
 
-                fo.TryGetValue(strKey, strPermission)
+                mdictExceptionalPermissions.TryGetValue(strKey, strPermission)
                 If Me.IsInteractive <> "Y" Then
                     If strPermission.Count > 0 Then
                         If Not [String].IsNullOrEmpty(strPermission(0).ToString()) Then

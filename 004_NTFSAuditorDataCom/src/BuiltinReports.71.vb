@@ -235,7 +235,7 @@ Partial Public Class BuiltinReports
             ServerName = GetServerNameFromUNCPath(ShareFolderPath)
             AssignedServerName = ServerName
 
-            eq = ShareFolderPath
+            mstrCurrentFolder = ShareFolderPath
 
 
             ' These are the same rules as the caller's, read again from ShareFolderPath.

@@ -70,7 +70,7 @@ Partial Public Class BuiltinReports
         Try
             serverName = GetServerNameFromUNCPath(folderPath)
             AssignedServerName = serverName
-            eq = folderPath
+            mstrCurrentFolder = folderPath
 
             ' GetAccessControl throws if the folder is missing or cannot be read. The Catch
             ' below only logs it, so such a folder produces no rows.

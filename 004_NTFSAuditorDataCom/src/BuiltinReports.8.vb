@@ -140,17 +140,17 @@ Partial Public Class BuiltinReports
                 inheritance = SAME_AS_PARENT
                 inheritedFlag = YES
                 If Not String.IsNullOrEmpty(ReportId) Then
-                    ' For Report225, iMWy is tested, and if it is False, GetSelectedAccountsFromDB
-                    ' runs and iMWy is tested again. The placeholder row is written only if iMWy
+                    ' For Report225, mblnSelectedAccountsFound is tested, and if it is False, GetSelectedAccountsFromDB
+                    ' runs and mblnSelectedAccountsFound is tested again. The placeholder row is written only if mblnSelectedAccountsFound
                     ' is True at one of those two checks. Any other report, or an empty ReportId,
                     ' always gets the placeholder row.
                     If String.Equals(ReportId, "Report225", StringComparison.InvariantCultureIgnoreCase) Then
-                        If iMWy Then
+                        If mblnSelectedAccountsFound Then
                             StoreFileProperties(MainTable, ServerName, ShareFolderName, strfilename, strType, UNCFilePath, ownerName, False)
                             StoreFolderSecurity(mstrPermissionTable, ServerName, ShareFolderName, strfilename, UNCFilePath, inheritance, accessRules, inheritedFlag, sids, "", "", "", "", False, "")
                         Else
                             GetSelectedAccountsFromDB(ReportId, strShareUNCPath, MainTable, mstrPermissionTable)
-                            If iMWy Then
+                            If mblnSelectedAccountsFound Then
                                 StoreFileProperties(MainTable, ServerName, ShareFolderName, strfilename, strType, UNCFilePath, ownerName, False)
                                 StoreFolderSecurity(mstrPermissionTable, ServerName, ShareFolderName, strfilename, UNCFilePath, inheritance, accessRules, inheritedFlag, sids, "", "", "", "", False, "")
                             End If
@@ -187,7 +187,7 @@ Partial Public Class BuiltinReports
 #Region "FILE level"
     ''' <summary>
     ''' Groups the allow and deny rules of one file into users, groups or aliases, and well-known
-    ''' SIDs, then writes them out. For Report225 it also adds the chosen accounts in fb that are
+    ''' SIDs, then writes them out. For Report225 it also adds the chosen accounts in mdictFilterAccounts that are
     ''' absent from the ACL. Every dictionary key is a SID string, because the rules are read with
     ''' GetType(SecurityIdentifier).
     ''' </summary>
@@ -231,9 +231,9 @@ Partial Public Class BuiltinReports
 
             AssignedServerName = strAuditUNCShareFolderPath
 
-            ' eq is an instance field, so it holds the path of the file handled most recently by
+            ' mstrCurrentFolder is an instance field, so it holds the path of the file handled most recently by
             ' this object.
-            eq = UNCFilePath
+            mstrCurrentFolder = UNCFilePath
 
             File_secuinstance = File.GetAccessControl(UNCFilePath)
 
@@ -480,14 +480,14 @@ Partial Public Class BuiltinReports
             Next
 
             ' Any report other than Report225 writes the rules found in the ACL. Report225 first
-            ' adds the chosen accounts from fb and then writes through SeperateInvlidAccountlist.
+            ' adds the chosen accounts from mdictFilterAccounts and then writes through SeperateInvlidAccountlist.
             If ReportId <> "Report225" Then
                 GetUsersEffectivePermissionFromDictionary_FileFolder(ServerName, ListOfPermission, ListOfInheritedPermissionNotInherited, ListOfGroup, ListOfPermissionNotInheritedGroup, ListOfWellKnownGroup, ListOfInheritedPermissionNotInheritedGroupNotInherited, ShareFolderName, FileName, UNCFilePath, StrDomainName, ownerName)
             Else
 
-                ' Each key of fb is an account alias. The first item of its list, if not empty,
+                ' Each key of mdictFilterAccounts is an account alias. The first item of its list, if not empty,
                 ' names the place where the SID is looked up first.
-                For Each ca_alias In fb.Keys
+                For Each ca_alias In mdictFilterAccounts.Keys
 
                     Dim ca_Sid As String = String.Empty
                     Dim ca_accountName As String = String.Empty
@@ -497,7 +497,7 @@ Partial Public Class BuiltinReports
 
                     Dim _accountAlias As String = ca_alias
 
-                    fb.TryGetValue(ca_alias, strList)
+                    mdictFilterAccounts.TryGetValue(ca_alias, strList)
 
                     If IsInteractive <> "Y" Then
                         ' The SID lookup tries the first list entry, then ServerName if that gives
@@ -607,6 +607,6 @@ Partial Public Class BuiltinReports
 
 #End Region
 
-    Dim eq As String
-    Dim fb As New Dictionary(Of String, List(Of String))
+    Dim mstrCurrentFolder As String
+    Dim mdictFilterAccounts As New Dictionary(Of String, List(Of String))
 End Class

@@ -165,7 +165,7 @@ NextRecord:
             MainTable = strShare
             mstrPermissionTable = strDatabaseConnectionString
             DatabaseName = "NTFSSABR.ark"
-            gf = New Generic.Dictionary(Of String, DomainDCInfo)()
+            mdictDomainControllers = New Generic.Dictionary(Of String, DomainDCInfo)()
             ' The folder, mode, level and domain arrays are read in parallel by the same
             ' index. Each must have an element for every processed i. CollArr(i) is passed on
             ' as the folder's domain name.
@@ -173,7 +173,7 @@ NextRecord:
                 ' Group and member collections are reset per folder, so each folder's member
                 ' details are saved from its own collection.
                 gg.Clear()
-                gh.Clear()
+                mdictMembershipAccounts.Clear()
                 IsCollectionUpdated = False
                 IncludeUpto = arrIncludeUpto(i)
                 IncludeAfter = arrIncludeAfter(i)
@@ -191,7 +191,7 @@ NextRecord:
         Finally
             ' The domain controller cache lives for one call. It is rebuilt at the start and
             ' emptied here even after an error.
-            gf.Clear()
+            mdictDomainControllers.Clear()
         End Try
 
     End Function
@@ -229,8 +229,8 @@ NextRecord:
                 GetDomainControllerInfo(strDomainName, objDomainController, strDCServerName, strDCServerUserName, strDCServerpassword, bIsHasRights)
                 If strDCServerName = "" Then
                     WriteToLog(0, "Unable to find domain controller for " & strDomainName & " .The reported information may be incorrect", "Built-in Reports", "GetListedSubFilePermissions")
-                ElseIf Not gf.ContainsKey(strDomainName.ToUpper()) Then
-                    gf.Add(strDomainName.ToUpper(), New DomainDCInfo With {.DCName = strDCServerName, .DomainName = strDomainName, .UserName = strDCServerUserName, .Password = strDCServerpassword, .IsHasRights = bIsHasRights})
+                ElseIf Not mdictDomainControllers.ContainsKey(strDomainName.ToUpper()) Then
+                    mdictDomainControllers.Add(strDomainName.ToUpper(), New DomainDCInfo With {.DCName = strDCServerName, .DomainName = strDomainName, .UserName = strDCServerUserName, .Password = strDCServerpassword, .IsHasRights = bIsHasRights})
                 End If
             End If
             ShowDetailedProgressTrack(mstrRootFolder, mstrRootFolder, "", False, False)

@@ -962,7 +962,7 @@ Partial Public Class BuiltinReports
 
     ''' <summary>Whether an account is one the report was asked for: any when no accounts were chosen.</summary>
     Private Function CheckAccountInMainTable(ByVal strTableName As String, ByVal strAccount As String, ByVal strShareName As String, ByVal strFolderName As String, ByVal strPath As String, ByVal strServerName As String, ByVal strObjectType As String, ByVal strExtraInfo As String) As Boolean
-        Return fb.Count = 0 OrElse fb.ContainsKey(strAccount)
+        Return mdictFilterAccounts.Count = 0 OrElse mdictFilterAccounts.ContainsKey(strAccount)
     End Function
 
     ''' <summary>The "same as parent" search row of an item that only inherits.</summary>

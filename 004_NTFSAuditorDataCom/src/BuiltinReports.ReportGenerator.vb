@@ -10,7 +10,7 @@ Partial Public Class BuiltinReports
 
     ''' <summary>
     ''' Reads the folder's ACL and sorts each rule by identity class, by allow or deny, and by
-    ''' inherited or explicit. For Report224 it also adds the accounts listed in fb that are not
+    ''' inherited or explicit. For Report224 it also adds the accounts listed in mdictFilterAccounts that are not
     ''' already on the ACL, then hands everything to the matching report writer. Any exception
     ''' is logged in the Catch below, and nothing is written for this folder.
     ''' </summary>
@@ -33,7 +33,7 @@ Partial Public Class BuiltinReports
             AssignedServerName = servername
             ' Stored before the ACL read, so the field holds this path even if
             ' GetAccessControl throws.
-            eq = strPath
+            mstrCurrentFolder = strPath
             objSecurity = Directory.GetAccessControl(strPath)
             If ExcludeInheritance Then
                 ' Explicit rules only. Asking for SecurityIdentifier keeps identities as raw
@@ -284,9 +284,9 @@ Partial Public Class BuiltinReports
                 Dim strObjectDomainName As String
                 Dim listTempValueCollection As List(Of String)
                 Dim strTempInheritaedFrom As String
-                ' fb must be set for this report. Enumerating Nothing throws, and the outer
+                ' mdictFilterAccounts must be set for this report. Enumerating Nothing throws, and the outer
                 ' Catch then ends the whole folder.
-                For Each AceValue In fb.Keys
+                For Each AceValue In mdictFilterAccounts.Keys
                     strTempObjectSid = String.Empty
                     strObjectName = String.Empty
                     strObjectClass1 = String.Empty
@@ -294,7 +294,7 @@ Partial Public Class BuiltinReports
                     listTempValueCollection = New List(Of String)
                     strTempInheritaedFrom = String.Empty
                     strTempInheritaedFrom = AceValue
-                    fb.TryGetValue(AceValue, listTempValueCollection)
+                    mdictFilterAccounts.TryGetValue(AceValue, listTempValueCollection)
                     If IsInteractive <> "Y" Then
                         If listTempValueCollection.Count > 0 Then
                             ' An empty first entry skips the listed domain and goes straight
@@ -319,13 +319,13 @@ Partial Public Class BuiltinReports
                     End If
 
                     If Not String.IsNullOrEmpty(strTempObjectSid) Then
-                        ' A malformed SID string throws here. That abandons the remaining fb
+                        ' A malformed SID string throws here. That abandons the remaining mdictFilterAccounts
                         ' entries through the outer Catch.
                         Dim objSecurityIdentifier = New SecurityIdentifier(strTempObjectSid)
                         TranslateAccountSid(objSecurityIdentifier, defaultDomainName, strObjectName, strObjectClass1, "")
                         ' An untranslated account is only logged. It is then dropped by the
                         ' name comparison below, because "Unknown Account" will not match the
-                        ' fb key.
+                        ' mdictFilterAccounts key.
                         If String.Equals(strObjectName, UNKNOWN_ACCOUNT, StringComparison.InvariantCultureIgnoreCase) Then
                             WriteToLog(Err.Number, "Unable to translate the account" & Space(1) & strTempInheritaedFrom & Space(1) & "on" & Space(1) & defaultDomainName, "Built-in Reports", "SeperateUserAndGroupsFromAceListUsingDictionary")
                         End If
@@ -333,13 +333,13 @@ Partial Public Class BuiltinReports
                     Else
                         WriteToLog(Err.Number, "Unable to translate the account" & Space(1) & strTempInheritaedFrom & Space(1) & "on" & Space(1) & defaultDomainName, "Built-in Reports", "SeperateUserAndGroupsFromAceListUsingDictionary")
                     End If
-                    ' Only an account whose resolved name equals the fb key, ignoring case, is
+                    ' Only an account whose resolved name equals the mdictFilterAccounts key, ignoring case, is
                     ' added. When no SID was found, strObjectName stays empty and the account
                     ' is skipped.
                     If String.Compare(strTempInheritaedFrom, strObjectName, True) = 0 Then
                         Select Case strObjectClass1
                             Case "User"
-                                ' Holds every resolved fb account regardless of class, so the
+                                ' Holds every resolved mdictFilterAccounts account regardless of class, so the
                                 ' Report224 writer can tell these accounts apart.
                                 If Not lstWellknownAccount.ContainsKey(strTempObjectSid) Then
                                     lstWellknownAccount.Add(strTempObjectSid, strTempObjectSid)
@@ -393,7 +393,7 @@ Partial Public Class BuiltinReports
     End Sub
 
     ''' <summary>
-    ''' Finds the domain controller details for strDomainName, first from the gf cache and
+    ''' Finds the domain controller details for strDomainName, first from the mdictDomainControllers cache and
     ''' otherwise by querying and caching them. It then writes one effective-rights row per
     ''' user, adding rights from each group the user belongs to and from Authenticated Users and
     ''' Everyone. Group and well-known account rows follow.
@@ -417,7 +417,7 @@ Partial Public Class BuiltinReports
             If Not String.IsNullOrEmpty(strDomainName) Then
                 ' Keys are stored upper-case. A case-insensitive scan finds the entry whatever
                 ' casing strDomainName has.
-                For Each objDomainEntry As KeyValuePair(Of String, DomainDCInfo) In gf
+                For Each objDomainEntry As KeyValuePair(Of String, DomainDCInfo) In mdictDomainControllers
                     If String.Equals(objDomainEntry.Key, strDomainName, StringComparison.InvariantCultureIgnoreCase) Then
                         objDomainInfo = objDomainEntry.Value
                         ' This changes the shared cached object, so its ServerName is whatever
@@ -435,14 +435,14 @@ Partial Public Class BuiltinReports
                     ' The lock spans both the lookup and the insert. The ContainsKey check
                     ' below stops a second caller that waited on the lock from adding the same
                     ' key again; Dictionary.Add would throw on a duplicate.
-                    SyncLock gf
+                    SyncLock mdictDomainControllers
                         GetDomainControllerInfo(strDomainName, objCredential, strDCName, strUserName, strPassword, hasRights)
                         ' Nothing is cached when no DC is found. objDomainInfo stays Nothing
                         ' for the membership checks, and the next call for this domain queries
                         ' again.
                         If strDCName = String.Empty Then
                             WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "ProcessUserAndGroupsFromAceList")
-                        ElseIf Not gf.ContainsKey(strDomainName.ToUpper()) Then
+                        ElseIf Not mdictDomainControllers.ContainsKey(strDomainName.ToUpper()) Then
                             objDomainInfo = New DomainDCInfo With {
                                 .DomainName = strDomainName,
                                 .DCName = strDCName,
@@ -451,7 +451,7 @@ Partial Public Class BuiltinReports
                                 .IsHasRights = hasRights,
                                 .ServerName = serverName
                             }
-                            gf.Add(strDomainName.ToUpper(), objDomainInfo)
+                            mdictDomainControllers.Add(strDomainName.ToUpper(), objDomainInfo)
                         End If
                     End SyncLock
                 End If
