@@ -7,8 +7,8 @@ Imports DocumentFormat.OpenXml.Spreadsheet
 Imports NTFSSecurityManagementSuiteCommon
 
 Partial Public Class BuiltinReports
-    Private I67aRZ As Boolean
-    Private q9GUcZ As New DataTable
+    Private mblnExportFileValid As Boolean
+    Private mdtCompareTargetRules As New DataTable
 
 
     Private Sub ConvertHTMLToDataTable(ByVal ReportPath As String)
@@ -29,14 +29,14 @@ Partial Public Class BuiltinReports
             ' Columns are added only when the shared table is empty. Later loads append rows to
             ' the same table and must keep this column order, which matches
             ' ConvertXLSXToDataTable.
-            If q9GUcZ.Columns.Count = 0 Then
-                q9GUcZ.Columns.Add("Folder Path", GetType(String))
-                q9GUcZ.Columns.Add("Sub-Folders", GetType(String))
-                q9GUcZ.Columns.Add("User Name", GetType(String))
-                q9GUcZ.Columns.Add("Access Type", GetType(String))
-                q9GUcZ.Columns.Add("Inherited", GetType(String))
-                q9GUcZ.Columns.Add("Permissions", GetType(String))
-                q9GUcZ.Columns.Add("Apply To", GetType(String))
+            If mdtCompareTargetRules.Columns.Count = 0 Then
+                mdtCompareTargetRules.Columns.Add("Folder Path", GetType(String))
+                mdtCompareTargetRules.Columns.Add("Sub-Folders", GetType(String))
+                mdtCompareTargetRules.Columns.Add("User Name", GetType(String))
+                mdtCompareTargetRules.Columns.Add("Access Type", GetType(String))
+                mdtCompareTargetRules.Columns.Add("Inherited", GetType(String))
+                mdtCompareTargetRules.Columns.Add("Permissions", GetType(String))
+                mdtCompareTargetRules.Columns.Add("Apply To", GetType(String))
             End If
 
             ' ReadWrite sharing lets the report be read while another program holds it open for
@@ -133,10 +133,10 @@ Partial Public Class BuiltinReports
                                 ' entries are excluded. Any other value is kept.
                                 If Inherited = YES Then
                                 Else
-                                    q9GUcZ.Rows.Add(FLDRPath, SubFoldes, UserName, AccessType, Inherited, permission, ApplyTo)
+                                    mdtCompareTargetRules.Rows.Add(FLDRPath, SubFoldes, UserName, AccessType, Inherited, permission, ApplyTo)
                                 End If
                             Else
-                                q9GUcZ.Rows.Add(FLDRPath, SubFoldes, UserName, AccessType, Inherited, permission, ApplyTo)
+                                mdtCompareTargetRules.Rows.Add(FLDRPath, SubFoldes, UserName, AccessType, Inherited, permission, ApplyTo)
                             End If
                         Next
                     Else
@@ -161,24 +161,24 @@ Partial Public Class BuiltinReports
                             If ExcludeInheritance = True Then
                                 If Inherited = YES Then
                                 Else
-                                    q9GUcZ.Rows.Add(FLDRPath, FLDRName, UserName, AccessType, Inherited, permission, ApplyTo)
+                                    mdtCompareTargetRules.Rows.Add(FLDRPath, FLDRName, UserName, AccessType, Inherited, permission, ApplyTo)
                                 End If
                             Else
-                                q9GUcZ.Rows.Add(FLDRPath, FLDRName, UserName, AccessType, Inherited, permission, ApplyTo)
+                                mdtCompareTargetRules.Rows.Add(FLDRPath, FLDRName, UserName, AccessType, Inherited, permission, ApplyTo)
                             End If
                         Next
                     End If
                 Else
                     MsgBox("Invalid Exported File." + vbCrLf + "The file must be generated from any one of the following built-in permission reports:" + vbCrLf + "1.List of permissions for folders." + vbCrLf + "2.List of permissions for specific users and groups on folders." + vbCrLf + "3.List of permissions for files." + vbCrLf + "4.List of permissions for specific users and groups on files.", MsgBoxStyle.Critical, mVariables.GStr_MsgCap)
-                    ' I67aRZ is set False only on the two rejection paths. The catch below leaves
+                    ' mblnExportFileValid is set False only on the two rejection paths. The catch below leaves
                     ' it unchanged.
-                    I67aRZ = False
+                    mblnExportFileValid = False
                     Exit Sub
                 End If
 
             Else
                 MsgBox("Invalid Exported File." + vbCrLf + vbCrLf + "The report file generated using NTFS Security Auditor can only be selected for comparison.", MsgBoxStyle.Critical, mVariables.GStr_MsgCap)
-                I67aRZ = False
+                mblnExportFileValid = False
                 Exit Sub
             End If
         Catch ex As Exception
@@ -200,14 +200,14 @@ Partial Public Class BuiltinReports
             Dim dtable As New DataTable
             Dim widgets As New ListView
 
-            If q9GUcZ.Columns.Count = 0 Then
-                q9GUcZ.Columns.Add("Folder Path", GetType(String))
-                q9GUcZ.Columns.Add("Sub-Folders", GetType(String))
-                q9GUcZ.Columns.Add("User Name", GetType(String))
-                q9GUcZ.Columns.Add("Access Type", GetType(String))
-                q9GUcZ.Columns.Add("Inherited", GetType(String))
-                q9GUcZ.Columns.Add("Permissions", GetType(String))
-                q9GUcZ.Columns.Add("Apply To", GetType(String))
+            If mdtCompareTargetRules.Columns.Count = 0 Then
+                mdtCompareTargetRules.Columns.Add("Folder Path", GetType(String))
+                mdtCompareTargetRules.Columns.Add("Sub-Folders", GetType(String))
+                mdtCompareTargetRules.Columns.Add("User Name", GetType(String))
+                mdtCompareTargetRules.Columns.Add("Access Type", GetType(String))
+                mdtCompareTargetRules.Columns.Add("Inherited", GetType(String))
+                mdtCompareTargetRules.Columns.Add("Permissions", GetType(String))
+                mdtCompareTargetRules.Columns.Add("Apply To", GetType(String))
             End If
 
             ' Opened read-only. Every sheet in the workbook is scanned in order.
@@ -289,10 +289,10 @@ Partial Public Class BuiltinReports
                         If ExcludeInheritance = True Then
                             If Inherited = YES Then
                             Else
-                                q9GUcZ.Rows.Add(FolderPath, SubFolders, userName, accessType, Inherited, permission, ApplyTo)
+                                mdtCompareTargetRules.Rows.Add(FolderPath, SubFolders, userName, accessType, Inherited, permission, ApplyTo)
                             End If
                         Else
-                            q9GUcZ.Rows.Add(FolderPath, SubFolders, userName, accessType, Inherited, permission, ApplyTo)
+                            mdtCompareTargetRules.Rows.Add(FolderPath, SubFolders, userName, accessType, Inherited, permission, ApplyTo)
                         End If
 
                     Next
@@ -313,21 +313,21 @@ Partial Public Class BuiltinReports
                         If ExcludeInheritance = True Then
                             If Inherited = YES Then
                             Else
-                                q9GUcZ.Rows.Add(FolderPath, folderName, UserName, AccessType, Inherited, permission, ApplyTo)
+                                mdtCompareTargetRules.Rows.Add(FolderPath, folderName, UserName, AccessType, Inherited, permission, ApplyTo)
                             End If
                         Else
-                            q9GUcZ.Rows.Add(FolderPath, folderName, UserName, AccessType, Inherited, permission, ApplyTo)
+                            mdtCompareTargetRules.Rows.Add(FolderPath, folderName, UserName, AccessType, Inherited, permission, ApplyTo)
                         End If
 
                     Next
                 Else
                     MsgBox("Invalid Exported File." + vbCrLf + "The file must be generated from any one of the following built-in permission reports:" + vbCrLf + "1.List of permissions for folders." + vbCrLf + "2.List of permissions for specific users and groups on folders." + vbCrLf + "3.List of permissions for files." + vbCrLf + "4.List of permissions for specific users and groups on files.", MsgBoxStyle.Critical, mVariables.GStr_MsgCap)
-                    I67aRZ = False
+                    mblnExportFileValid = False
                     Exit Sub
                 End If
             Else
                 MsgBox("Invalid Exported File." + vbCrLf + vbCrLf + "The report file generated using NTFS Security Auditor can only be selected for comparison.", MsgBoxStyle.Critical, mVariables.GStr_MsgCap)
-                I67aRZ = False
+                mblnExportFileValid = False
                 Exit Sub
             End If
         Catch ex As Exception

@@ -9,7 +9,7 @@ Imports CollectorUtilities.ConnectionManagement
 
 Partial Public Class BuiltinReports
 
-    Private fPwFHZ As String
+    Private mstrCompareSourceFolder As String
 
 #Region "Compare ACLs "
     Public Sub GetSharePermissionsForCompareACLsExport(ByVal strExportFilePath As String, ByVal VarShareFolderList As Object(), ByVal varApplyUptoShareFolderslevel As Object, ByVal varOnlyOnShareFolderslevel As Object, ByVal varAfterShareFolderslevel As Object, ByVal varLeafShareFolderslevel As Object, ByVal varSubFolderlevelList As Object(), ByVal strTableName1 As String, ByVal strTableName2 As String, ByVal varShareDomainList As Object())
@@ -33,20 +33,20 @@ Partial Public Class BuiltinReports
 
             If (ISEmpty(strExportFilePath) = False) Then
                 StrExt = System.IO.Path.GetExtension(strExportFilePath)
-                I67aRZ = True
+                mblnExportFileValid = True
 
                 If String.Equals(StrExt, ".CSV", StringComparison.InvariantCultureIgnoreCase) Then
                     ConvertCSVToDataTable(strExportFilePath) : UUSharedFolderDattable = dtCSVSource
                 ElseIf String.Equals(StrExt, ".HTML", StringComparison.InvariantCultureIgnoreCase) Then
-                    ConvertHTMLToDataTable(strExportFilePath) : UUSharedFolderDattable = q9GUcZ
+                    ConvertHTMLToDataTable(strExportFilePath) : UUSharedFolderDattable = mdtCompareTargetRules
                 ElseIf String.Equals(StrExt, ".XLSX", StringComparison.InvariantCultureIgnoreCase) Then
-                    ConvertXLSXToDataTable(strExportFilePath) : UUSharedFolderDattable = q9GUcZ
+                    ConvertXLSXToDataTable(strExportFilePath) : UUSharedFolderDattable = mdtCompareTargetRules
                 End If
             End If
 
-            ' Folder collection runs only when I67aRZ is True. It is set above when an export path
+            ' Folder collection runs only when mblnExportFileValid is True. It is set above when an export path
             ' is given; with an empty path it keeps whatever value an earlier call left.
-            If I67aRZ = False Then
+            If mblnExportFileValid = False Then
                 Exit Sub
             End If
             Dim IntCount As Integer
@@ -199,8 +199,8 @@ Partial Public Class BuiltinReports
                         ' strFolderName only in case would be collected twice, although
                         ' IsAlreadyFoldersUpdated also guards against duplicates.
                         If Not String.Equals(strFolderName, subFolderName) Then
-                            ' fPwFHZ is updated only by the up-to and only-on branches.
-                            fPwFHZ = subFolderName
+                            ' mstrCompareSourceFolder is updated only by the up-to and only-on branches.
+                            mstrCompareSourceFolder = subFolderName
                             strServerName = GetServerNameFromUNCPath(subFolderName)
                             GetSubListedBaseFolderForCompareACLsExport(strServerName, subFolderName, strShareDomainname)
 
@@ -216,7 +216,7 @@ Partial Public Class BuiltinReports
                         End If
                         ShowDetailedProgressTrack(mstrRootFolder, Path.GetFileName(subFolderName), "", False, False)
                         If Not String.Equals(strFolderName, subFolderName) Then
-                            fPwFHZ = subFolderName
+                            mstrCompareSourceFolder = subFolderName
                             strServerName = GetServerNameFromUNCPath(subFolderName)
                             GetSubListedBaseFolderForCompareACLsExport(strServerName, subFolderName, strShareDomainname)
 

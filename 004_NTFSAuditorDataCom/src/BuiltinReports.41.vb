@@ -3,12 +3,12 @@ Imports System.IO
 Imports System.Security.AccessControl
 Partial Public Class BuiltinReports
 
-    Private ei As Integer
-    Private ej As New System.Windows.Forms.ListView
-    Private ek As String
-    Private Uj1F8 As String
-    Private VaNfk As String
-    Private el As New System.Data.DataTable
+    Private mintCompareRuleIndex As Integer
+    Private mlvwFolderRules As New System.Windows.Forms.ListView
+    Private mstrCompareTargetFolder As String
+    Private mstrCompareSourceRoot As String
+    Private mstrCompareTargetRoot As String
+    Private mdtCompareSourceRules As New System.Data.DataTable
 
 #Region "Compare ACLs"
 
@@ -108,8 +108,8 @@ Partial Public Class BuiltinReports
                 mblnHasRights = HasRights("")
             End If
             ' A header row with the path in both columns is written when the path equals either
-            ' Uj1F8 or VaNfk. The read below happens either way.
-            If (String.Equals(Uj1F8, str_DestPath, StringComparison.InvariantCultureIgnoreCase) Or String.Equals(VaNfk, str_DestPath, StringComparison.InvariantCultureIgnoreCase)) Then
+            ' mstrCompareSourceRoot or mstrCompareTargetRoot. The read below happens either way.
+            If (String.Equals(mstrCompareSourceRoot, str_DestPath, StringComparison.InvariantCultureIgnoreCase) Or String.Equals(mstrCompareTargetRoot, str_DestPath, StringComparison.InvariantCultureIgnoreCase)) Then
                 ShowDetailedProgressTrack(mstrRootFolder, mstrRootFolder, "", False, False)
             End If
             GetFolderObjectPermissionsForCompareACLs(str_RootPath, str_DestPath, str_DestinationDomainName)
@@ -156,20 +156,20 @@ Partial Public Class BuiltinReports
                             If String.Equals(System.IO.Path.GetFileName(path), System.IO.Path.GetFileName(dest_Path), StringComparison.InvariantCultureIgnoreCase) Then
                                 spSource = path.Split("\"c)
                                 spDest = dest_Path.Split("\"c)
-                                ShowDetailedProgressTrack(Uj1F8, System.IO.Path.GetFileName(path), "", False, False)
+                                ShowDetailedProgressTrack(mstrCompareSourceRoot, System.IO.Path.GetFileName(path), "", False, False)
                                 ' Ordinal compare. The root folder itself is not read again, but
                                 ' its header row above is still written.
                                 If Not (String.Equals(str_RootPath, path)) Then
-                                    fPwFHZ = path
+                                    mstrCompareSourceFolder = path
                                     errPath = GetServerNameFromUNCPath(path)
                                     ' The first argument is the folder's server name, and the
                                     ' called method passes it on as the server name despite its
                                     ' parameter name.
                                     Me.GetFoldersPermissionsForCompareACLs(errPath, path, sourcePath)
                                 End If
-                                ShowDetailedProgressTrack(VaNfk, System.IO.Path.GetFileName(dest_Path), "", False, False)
+                                ShowDetailedProgressTrack(mstrCompareTargetRoot, System.IO.Path.GetFileName(dest_Path), "", False, False)
                                 If Not (String.Equals(str_DestPath, dest_Path)) Then
-                                    ek = dest_Path
+                                    mstrCompareTargetFolder = dest_Path
                                     errPath = GetServerNameFromUNCPath(dest_Path)
                                     Me.GetFoldersPermissionsForCompareACLs(errPath, dest_Path, destPath)
                                 End If
@@ -189,15 +189,15 @@ Partial Public Class BuiltinReports
                             If String.Equals(System.IO.Path.GetFileName(path), System.IO.Path.GetFileName(dest_Path), StringComparison.InvariantCultureIgnoreCase) Then
                                 spSource = path.Split("\"c)
                                 spDest = dest_Path.Split("\"c)
-                                ShowDetailedProgressTrack(Uj1F8, System.IO.Path.GetFileName(path), "", False, False)
+                                ShowDetailedProgressTrack(mstrCompareSourceRoot, System.IO.Path.GetFileName(path), "", False, False)
                                 If Not (String.Equals(str_RootPath, path)) Then
-                                    fPwFHZ = path
+                                    mstrCompareSourceFolder = path
                                     errPath = GetServerNameFromUNCPath(path)
                                     Me.GetFoldersPermissionsForCompareACLs(errPath, path, sourcePath)
                                 End If
-                                ShowDetailedProgressTrack(VaNfk, System.IO.Path.GetFileName(dest_Path), "", False, False)
+                                ShowDetailedProgressTrack(mstrCompareTargetRoot, System.IO.Path.GetFileName(dest_Path), "", False, False)
                                 If Not (String.Equals(str_DestPath, dest_Path)) Then
-                                    ek = dest_Path
+                                    mstrCompareTargetFolder = dest_Path
                                     errPath = GetServerNameFromUNCPath(dest_Path)
                                     Me.GetFoldersPermissionsForCompareACLs(errPath, dest_Path, destPath)
                                 End If
@@ -217,15 +217,15 @@ Partial Public Class BuiltinReports
                             If String.Equals(System.IO.Path.GetFileName(path), System.IO.Path.GetFileName(dest_Path), StringComparison.InvariantCultureIgnoreCase) Then
                                 spSource = path.Split("\"c)
                                 spDest = dest_Path.Split("\"c)
-                                ShowDetailedProgressTrack(Uj1F8, System.IO.Path.GetFileName(path), "", False, False)
+                                ShowDetailedProgressTrack(mstrCompareSourceRoot, System.IO.Path.GetFileName(path), "", False, False)
                                 If Not (String.Equals(str_RootPath, path)) Then
-                                    fPwFHZ = path
+                                    mstrCompareSourceFolder = path
                                     errPath = GetServerNameFromUNCPath(path)
                                     Me.GetFoldersPermissionsForCompareACLs(errPath, path, sourcePath)
                                 End If
-                                ShowDetailedProgressTrack(VaNfk, System.IO.Path.GetFileName(dest_Path), "", False, False)
+                                ShowDetailedProgressTrack(mstrCompareTargetRoot, System.IO.Path.GetFileName(dest_Path), "", False, False)
                                 If Not (String.Equals(str_DestPath, dest_Path)) Then
-                                    ek = dest_Path
+                                    mstrCompareTargetFolder = dest_Path
                                     errPath = GetServerNameFromUNCPath(dest_Path)
                                     Me.GetFoldersPermissionsForCompareACLs(errPath, dest_Path, destPath)
                                 End If
@@ -243,15 +243,15 @@ Partial Public Class BuiltinReports
                             Return
                         Else
                             If String.Equals(System.IO.Path.GetFileName(path), System.IO.Path.GetFileName(dest_Path), StringComparison.InvariantCultureIgnoreCase) Then
-                                ShowDetailedProgressTrack(Uj1F8, System.IO.Path.GetFileName(path), "", False, False)
+                                ShowDetailedProgressTrack(mstrCompareSourceRoot, System.IO.Path.GetFileName(path), "", False, False)
                                 If Not (String.Equals(str_RootPath, path)) Then
-                                    fPwFHZ = path
+                                    mstrCompareSourceFolder = path
                                     errPath = GetServerNameFromUNCPath(path)
                                     Me.GetFoldersPermissionsForCompareACLs(errPath, path, sourcePath)
                                 End If
-                                ShowDetailedProgressTrack(VaNfk, System.IO.Path.GetFileName(dest_Path), "", False, False)
+                                ShowDetailedProgressTrack(mstrCompareTargetRoot, System.IO.Path.GetFileName(dest_Path), "", False, False)
                                 If Not (String.Equals(str_DestPath, dest_Path)) Then
-                                    ek = dest_Path
+                                    mstrCompareTargetFolder = dest_Path
                                     errPath = GetServerNameFromUNCPath(dest_Path)
                                     Me.GetFoldersPermissionsForCompareACLs(errPath, dest_Path, destPath)
                                     ' Only this branch stops after the first matching target. Here
@@ -347,7 +347,7 @@ Partial Public Class BuiltinReports
     End Sub
 
     ''' <summary>
-    ''' Lists one folder's rules into el (source) or q9GUcZ (target), then compares the tables once
+    ''' Lists one folder's rules into mdtCompareSourceRules (source) or mdtCompareTargetRules (target), then compares the tables once
     ''' both hold rows.
     ''' </summary>
     Private Sub ProcessAceListForCompareACLsShareFolders(ByRef str_ShareName As String, ByRef FolderServerName As String, ByRef rootPath As String, ByRef folder_path As String, ByRef str_Permission As String, ByRef str_DomainName As String)
@@ -376,40 +376,40 @@ Partial Public Class BuiltinReports
         Dim ItemCount As Integer
         Dim ace As FileSystemAccessRule
         Try
-            ' ej is a shared scratch list. It is cleared here and in Finally, so no rows carry
+            ' mlvwFolderRules is a shared scratch list. It is cleared here and in Finally, so no rows carry
             ' over between folders.
-            ej.Clear()
+            mlvwFolderRules.Clear()
 
-            ' Rows land in el only when fPwFHZ equals the path received as rootPath, and in q9GUcZ
-            ' only when ek equals it. A path matching neither still has its rules read but stores
-            ' nothing. The caller sets fPwFHZ or ek just before each read, and that assignment
+            ' Rows land in mdtCompareSourceRules only when mstrCompareSourceFolder equals the path received as rootPath, and in mdtCompareTargetRules
+            ' only when mstrCompareTargetFolder equals it. A path matching neither still has its rules read but stores
+            ' nothing. The caller sets mstrCompareSourceFolder or mstrCompareTargetFolder just before each read, and that assignment
             ' decides the side.
-            If fPwFHZ = rootPath Then
+            If mstrCompareSourceFolder = rootPath Then
                 ' Columns are added once, while the table has none. Their order must match the
                 ' Rows.Add arguments below. The (B) and (C) suffixes keep source and target column
                 ' names distinct.
-                If el.Columns.Count = 0 Then
-                    el.Columns.Add("Host Name(B)", GetType(String))
-                    el.Columns.Add("Share Name(B)", GetType(String))
-                    el.Columns.Add("Sub-Folders(B)", GetType(String))
-                    el.Columns.Add("Folder Path(B)", GetType(String))
-                    el.Columns.Add("User Name(B)", GetType(String))
-                    el.Columns.Add("Permissions(B)", GetType(String))
-                    el.Columns.Add("Access Type(B)", GetType(String))
-                    el.Columns.Add("Inherited(B)", GetType(String))
-                    el.Columns.Add("Apply To(B)", GetType(String))
+                If mdtCompareSourceRules.Columns.Count = 0 Then
+                    mdtCompareSourceRules.Columns.Add("Host Name(B)", GetType(String))
+                    mdtCompareSourceRules.Columns.Add("Share Name(B)", GetType(String))
+                    mdtCompareSourceRules.Columns.Add("Sub-Folders(B)", GetType(String))
+                    mdtCompareSourceRules.Columns.Add("Folder Path(B)", GetType(String))
+                    mdtCompareSourceRules.Columns.Add("User Name(B)", GetType(String))
+                    mdtCompareSourceRules.Columns.Add("Permissions(B)", GetType(String))
+                    mdtCompareSourceRules.Columns.Add("Access Type(B)", GetType(String))
+                    mdtCompareSourceRules.Columns.Add("Inherited(B)", GetType(String))
+                    mdtCompareSourceRules.Columns.Add("Apply To(B)", GetType(String))
                 End If
-            ElseIf ek = rootPath Then
-                If q9GUcZ.Columns.Count = 0 Then
-                    q9GUcZ.Columns.Add("Host Name(C)", GetType(String))
-                    q9GUcZ.Columns.Add("Share Name(C)", GetType(String))
-                    q9GUcZ.Columns.Add("Sub-Folders(C)", GetType(String))
-                    q9GUcZ.Columns.Add("Folder Path(C)", GetType(String))
-                    q9GUcZ.Columns.Add("User Name(C)", GetType(String))
-                    q9GUcZ.Columns.Add("Permissions(C)", GetType(String))
-                    q9GUcZ.Columns.Add("Access Type(C)", GetType(String))
-                    q9GUcZ.Columns.Add("Inherited(C)", GetType(String))
-                    q9GUcZ.Columns.Add("Apply To(C)", GetType(String))
+            ElseIf mstrCompareTargetFolder = rootPath Then
+                If mdtCompareTargetRules.Columns.Count = 0 Then
+                    mdtCompareTargetRules.Columns.Add("Host Name(C)", GetType(String))
+                    mdtCompareTargetRules.Columns.Add("Share Name(C)", GetType(String))
+                    mdtCompareTargetRules.Columns.Add("Sub-Folders(C)", GetType(String))
+                    mdtCompareTargetRules.Columns.Add("Folder Path(C)", GetType(String))
+                    mdtCompareTargetRules.Columns.Add("User Name(C)", GetType(String))
+                    mdtCompareTargetRules.Columns.Add("Permissions(C)", GetType(String))
+                    mdtCompareTargetRules.Columns.Add("Access Type(C)", GetType(String))
+                    mdtCompareTargetRules.Columns.Add("Inherited(C)", GetType(String))
+                    mdtCompareTargetRules.Columns.Add("Apply To(C)", GetType(String))
                 End If
             End If
             str_ServerName = GetServerNameFromUNCPath(rootPath)
@@ -468,34 +468,34 @@ Partial Public Class BuiltinReports
                     Next
                 End If
                 str_Perm = res.ToString().Trim()
-                With ej.Items.Add(principalSid)
+                With mlvwFolderRules.Items.Add(principalSid)
                     .SubItems.Add(str_Perm)
                     .SubItems.Add(inheritanceInfo)
                     .SubItems.Add(str_Grp)
                     .SubItems.Add(str_ApplyTo)
                 End With
             Next
-            objShow_ACL_listView = ej : CompareFolderPermissions()
+            objShow_ACL_listView = mlvwFolderRules : CompareFolderPermissions()
 
-            ItemCount = ej.Items.Count
-            If fPwFHZ = rootPath Then
-                For ei = 0 To ItemCount - 1
+            ItemCount = mlvwFolderRules.Items.Count
+            If mstrCompareSourceFolder = rootPath Then
+                For mintCompareRuleIndex = 0 To ItemCount - 1
                     ' Columns are filled by argument position, not by parameter name: Host Name
                     ' gets folder_path, which the caller fills with the server name, and
                     ' Sub-Folders gets FolderServerName, which carries the folder's own name (FD).
                     ' SubItems(1) to (4) are permissions, access type, inherited and apply-to;
                     ' SubItems(0) is the item text, already read through .Text.
-                    el.Rows.Add(folder_path, shareName, FolderServerName, rootPath, ej.Items(ei).Text, ej.Items(ei).SubItems(1).Text, ej.Items(ei).SubItems(2).Text, ej.Items(ei).SubItems(3).Text, ej.Items(ei).SubItems(4).Text)
+                    mdtCompareSourceRules.Rows.Add(folder_path, shareName, FolderServerName, rootPath, mlvwFolderRules.Items(mintCompareRuleIndex).Text, mlvwFolderRules.Items(mintCompareRuleIndex).SubItems(1).Text, mlvwFolderRules.Items(mintCompareRuleIndex).SubItems(2).Text, mlvwFolderRules.Items(mintCompareRuleIndex).SubItems(3).Text, mlvwFolderRules.Items(mintCompareRuleIndex).SubItems(4).Text)
                 Next
-            ElseIf ek = rootPath Then
-                For ei = 0 To ItemCount - 1
-                    q9GUcZ.Rows.Add(folder_path, shareName, FolderServerName, rootPath, ej.Items(ei).Text, ej.Items(ei).SubItems(1).Text, ej.Items(ei).SubItems(2).Text, ej.Items(ei).SubItems(3).Text, ej.Items(ei).SubItems(4).Text)
+            ElseIf mstrCompareTargetFolder = rootPath Then
+                For mintCompareRuleIndex = 0 To ItemCount - 1
+                    mdtCompareTargetRules.Rows.Add(folder_path, shareName, FolderServerName, rootPath, mlvwFolderRules.Items(mintCompareRuleIndex).Text, mlvwFolderRules.Items(mintCompareRuleIndex).SubItems(1).Text, mlvwFolderRules.Items(mintCompareRuleIndex).SubItems(2).Text, mlvwFolderRules.Items(mintCompareRuleIndex).SubItems(3).Text, mlvwFolderRules.Items(mintCompareRuleIndex).SubItems(4).Text)
                 Next
             End If
             ' This runs after every folder once both tables hold any rows, so the comparison
             ' repeats over the accumulated tables rather than running once at the end.
-            If el.Rows.Count > 0 And q9GUcZ.Rows.Count > 0 Then
-                ComparisonTable(el, q9GUcZ)
+            If mdtCompareSourceRules.Rows.Count > 0 And mdtCompareTargetRules.Rows.Count > 0 Then
+                ComparisonTable(mdtCompareSourceRules, mdtCompareTargetRules)
             End If
         Catch ex As Exception
             Me.WriteToLog(Err.Number, ex.Message, "Built-in Reports", "ProcessAceListForCompareACLsShareFolders")
@@ -506,7 +506,7 @@ Partial Public Class BuiltinReports
             str_ServerName = Nothing
             fullPerm = Nothing
             comp = Nothing
-            ej.Clear()
+            mlvwFolderRules.Clear()
         End Try
     End Sub
 
