@@ -712,7 +712,7 @@ Partial Public Class BuiltinReports
                 End If
             End If
 
-            ' With member details on, groups and aliases are queued in gg for later expansion
+            ' With member details on, groups and aliases are queued in mlstPendingGroups for later expansion
             ' instead of being written now. Every other account is written at once.
             If Me.IncludeMember And Not strAccountName = UNKNOWN_ACCOUNT Then
                 If strAccountType = "Group" Or strAccountType = "Alias" Then
@@ -738,9 +738,9 @@ Partial Public Class BuiltinReports
 
                             End If
 
-                            gg.Add(New GroupMemeberInfo() With {.ServerName = strServerName, .strShareName = strShareFolderName, .strFolderName = strFolderName, .strFolderPath = strFolderPath, .strSidValue = strAccountName, .strPermission = strFilePermissions.ToString, .strIsInherited = strIsInherited, .strApplyTo = strApplyTo, .strAccountType = strAccountCategary, .strAccessType = strAccessControlType, .strObjectSIDValue = strIncludeSIDValue, .IncludegroupMembership = Me.IncludeMembership, .objType = objType})
+                            mlstPendingGroups.Add(New GroupMemeberInfo() With {.ServerName = strServerName, .strShareName = strShareFolderName, .strFolderName = strFolderName, .strFolderPath = strFolderPath, .strSidValue = strAccountName, .strPermission = strFilePermissions.ToString, .strIsInherited = strIsInherited, .strApplyTo = strApplyTo, .strAccountType = strAccountCategary, .strAccessType = strAccessControlType, .strObjectSIDValue = strIncludeSIDValue, .IncludegroupMembership = Me.IncludeMembership, .objType = objType})
                         Else
-                            gg.Add(New GroupMemeberInfo() With {.ServerName = strServerName, .strShareName = strShareFolderName, .strFolderName = strFolderName, .strFolderPath = strFolderPath, .strSidValue = strAccountName, .strPermission = strFilePermissions.ToString, .strIsInherited = strIsInherited, .strApplyTo = strApplyTo, .strAccountType = strAccountCategary, .strAccessType = strAccessControlType, .strObjectSIDValue = strIncludeSIDValue, .IncludegroupMembership = Me.IncludeMembership, .objType = objType})
+                            mlstPendingGroups.Add(New GroupMemeberInfo() With {.ServerName = strServerName, .strShareName = strShareFolderName, .strFolderName = strFolderName, .strFolderPath = strFolderPath, .strSidValue = strAccountName, .strPermission = strFilePermissions.ToString, .strIsInherited = strIsInherited, .strApplyTo = strApplyTo, .strAccountType = strAccountCategary, .strAccessType = strAccessControlType, .strObjectSIDValue = strIncludeSIDValue, .IncludegroupMembership = Me.IncludeMembership, .objType = objType})
                         End If
 
                     End If

@@ -6,7 +6,7 @@ Imports NTFSSecurityManagementSuiteCommon.mGlob
 Partial Public Class BuiltinReports
 
 
-    Private w8wOpZ As DataColumn
+    Private mobjNewColumn As DataColumn
 
     ''' <summary>
     ''' Check member table contains all the required columns
@@ -20,39 +20,39 @@ Partial Public Class BuiltinReports
             ' Missing columns are appended in this order. StoreGroupMembersToTable adds rows by
             ' position, so the table's column order must stay ServerName, UserName, Members,
             ' MemberType, SubGroupMembers.
-            If Not eg.Columns.Contains("ServerName") Then
-                w8wOpZ = New DataColumn
-                w8wOpZ.ColumnName = "ServerName"
-                w8wOpZ.DataType = Type.GetType("System.String")
-                eg.Columns.Add(w8wOpZ)
+            If Not mdtMemberCache.Columns.Contains("ServerName") Then
+                mobjNewColumn = New DataColumn
+                mobjNewColumn.ColumnName = "ServerName"
+                mobjNewColumn.DataType = Type.GetType("System.String")
+                mdtMemberCache.Columns.Add(mobjNewColumn)
             End If
 
-            If Not eg.Columns.Contains("UserName") Then
-                w8wOpZ = New DataColumn
-                w8wOpZ.ColumnName = "UserName"
-                w8wOpZ.DataType = Type.GetType("System.String")
-                eg.Columns.Add(w8wOpZ)
+            If Not mdtMemberCache.Columns.Contains("UserName") Then
+                mobjNewColumn = New DataColumn
+                mobjNewColumn.ColumnName = "UserName"
+                mobjNewColumn.DataType = Type.GetType("System.String")
+                mdtMemberCache.Columns.Add(mobjNewColumn)
             End If
 
-            If Not eg.Columns.Contains("Members") Then
-                w8wOpZ = New DataColumn
-                w8wOpZ.ColumnName = "Members"
-                w8wOpZ.DataType = Type.GetType("System.String")
-                eg.Columns.Add(w8wOpZ)
+            If Not mdtMemberCache.Columns.Contains("Members") Then
+                mobjNewColumn = New DataColumn
+                mobjNewColumn.ColumnName = "Members"
+                mobjNewColumn.DataType = Type.GetType("System.String")
+                mdtMemberCache.Columns.Add(mobjNewColumn)
             End If
 
-            If Not eg.Columns.Contains("MemberType") Then
-                w8wOpZ = New DataColumn
-                w8wOpZ.ColumnName = "MemberType"
-                w8wOpZ.DataType = Type.GetType("System.String")
-                eg.Columns.Add(w8wOpZ)
+            If Not mdtMemberCache.Columns.Contains("MemberType") Then
+                mobjNewColumn = New DataColumn
+                mobjNewColumn.ColumnName = "MemberType"
+                mobjNewColumn.DataType = Type.GetType("System.String")
+                mdtMemberCache.Columns.Add(mobjNewColumn)
             End If
 
-            If Not eg.Columns.Contains("SubGroupMembers") Then
-                w8wOpZ = New DataColumn
-                w8wOpZ.ColumnName = "SubGroupMembers"
-                w8wOpZ.DataType = Type.GetType("System.String")
-                eg.Columns.Add(w8wOpZ)
+            If Not mdtMemberCache.Columns.Contains("SubGroupMembers") Then
+                mobjNewColumn = New DataColumn
+                mobjNewColumn.ColumnName = "SubGroupMembers"
+                mobjNewColumn.DataType = Type.GetType("System.String")
+                mdtMemberCache.Columns.Add(mobjNewColumn)
             End If
 
         Catch ex As Exception
@@ -202,11 +202,11 @@ Partial Public Class BuiltinReports
                                     ' parentEntry itself, resolved against AssignedServerName.
                                     GetMemberDetailsFromDC(node, objGroupEntry, sub_grp_entry, depth, strMember, strMemberType, strSubGroupMembers, False)
                                     WriteGroupMembersToList(strMember, strMemberType, strSubGroupMembers)
-                                    StoreGroupMembersToTable(strServerName, Me.norUMZ, strMember, strMemberType, strSubGroupMembers)
+                                    StoreGroupMembersToTable(strServerName, Me.mstrMemberSid, strMember, strMemberType, strSubGroupMembers)
                                 ElseIf sid.IsAccountSid And Not (String.Compare(sub_grp_entry.SchemaClassName, "Group", True) = 0) Then
                                     GetMemberDetailsFromDC(act, objGroupEntry, sub_grp_entry, depth, strMember, strMemberType, strSubGroupMembers, False)
                                     WriteGroupMembersToList(strMember, strMemberType, strSubGroupMembers)
-                                    StoreGroupMembersToTable(strServerName, Me.norUMZ, strMember, strMemberType, strSubGroupMembers)
+                                    StoreGroupMembersToTable(strServerName, Me.mstrMemberSid, strMember, strMemberType, strSubGroupMembers)
 
                                 ElseIf (String.Compare(sub_grp_entry.SchemaClassName, "Group", True) = 0) Then
                                     If sid.IsAccountSid.Equals(Me.LocalMachineSid) Then
@@ -219,7 +219,7 @@ Partial Public Class BuiltinReports
                                         If IsSubGroupEnabled Then
                                             GetMemberDetailsFromDC(act, objGroupEntry, sub_grp_entry, depth, strMember, strMemberType, strSubGroupMembers, False)
                                             WriteGroupMembersToList(strMember, strMemberType, strSubGroupMembers)
-                                            StoreGroupMembersToTable(strServerName, Me.norUMZ, strMember, strMemberType, strSubGroupMembers)
+                                            StoreGroupMembersToTable(strServerName, Me.mstrMemberSid, strMember, strMemberType, strSubGroupMembers)
                                             GetLocalGroupMemberFromDC(objGroupEntry, objGroupEntry, objGroupEntry, sid, depth + 1, strServerName, False)
                                         Else
                                             GetLocalGroupMemberFromDC(node, objGroupEntry, sub_grp_entry, sid, depth + 1, strServerName, False)
@@ -282,7 +282,7 @@ Partial Public Class BuiltinReports
 
                     blnHasMembers = True
                     ' Checked for every member, so the walk stops mid-group once mblnStopRequested is set.
-                    ' Rows already written stay in ef and eg.
+                    ' Rows already written stay in mlstExpandedMembers and mdtMemberCache.
                     If (mblnStopRequested) Then
                         Exit Function
                     End If
@@ -299,11 +299,11 @@ Partial Public Class BuiltinReports
                             If Not sid.IsAccountSid Then
                                 GetBasicMemberinformation(node, parentEntry, objMemberEntry, depth, strMember, strMemberType, strSubGroupMembers, False)
                                 WriteGroupMembersToList(strMember, "Well Known SID", strSubGroupMembers)
-                                StoreGroupMembersToTable(strServerName, Me.norUMZ, strMember, "Well Known SID", strSubGroupMembers)
+                                StoreGroupMembersToTable(strServerName, Me.mstrMemberSid, strMember, "Well Known SID", strSubGroupMembers)
                             ElseIf sid.IsAccountSid And Not (String.Compare(objMemberEntry.SchemaClassName, "Group", True) = 0) Then
                                 GetBasicMemberinformation(node, parentEntry, objMemberEntry, depth, strMember, strMemberType, strSubGroupMembers, False)
                                 WriteGroupMembersToList(strMember, strMemberType, strSubGroupMembers)
-                                StoreGroupMembersToTable(strServerName, Me.norUMZ, strMember, strMemberType, strSubGroupMembers)
+                                StoreGroupMembersToTable(strServerName, Me.mstrMemberSid, strMember, strMemberType, strSubGroupMembers)
 
                             ElseIf (String.Compare(objMemberEntry.SchemaClassName, "Group", True) = 0) Then
                                 ' The group member's name is resolved against AssignedServerName.
@@ -335,11 +335,11 @@ Partial Public Class BuiltinReports
                     ' if no member in group just write empty member
                     If depth = 0 Then
                         WriteGroupMembersToList("", "", "")
-                        StoreGroupMembersToTable(strServerName, Me.norUMZ, "", "", "")
+                        StoreGroupMembersToTable(strServerName, Me.mstrMemberSid, "", "", "")
                     Else
                         GetBasicMemberinformation(node, parentEntry, Nothing, depth, strMember, strMemberType, strSubGroupMembers, False)
                         WriteGroupMembersToList(strMember, strMemberType, "")
-                        StoreGroupMembersToTable(strServerName, Me.norUMZ, strMember, strMemberType, "")
+                        StoreGroupMembersToTable(strServerName, Me.mstrMemberSid, strMember, strMemberType, "")
                     End If
 
                 End If
@@ -523,9 +523,9 @@ Partial Public Class BuiltinReports
     ''' </summary>
     Private Sub WriteGroupMembersToList(ByVal ParentMember As String, ByVal ParentType As String, ByVal ParentSubGroupMembers As String)
         Try
-            ' The entries are anonymous types with Members, Type and SubGroup. Since ef holds
+            ' The entries are anonymous types with Members, Type and SubGroup. Since mlstExpandedMembers holds
             ' Object, readers reach these properties only through late binding or reflection.
-            With Me.ef
+            With Me.mlstExpandedMembers
                 .Add(New With {.Members = ParentMember, .Type = ParentType, .SubGroup = ParentSubGroupMembers})
             End With
         Catch ex As Exception
@@ -534,11 +534,11 @@ Partial Public Class BuiltinReports
     End Sub
 
     ''' <summary>
-    ''' Values are placed by position, not by column name. norUMZ lands in the UserName slot.
+    ''' Values are placed by position, not by column name. mstrMemberSid lands in the UserName slot.
     ''' </summary>
     Private Sub StoreGroupMembersToTable(ByVal Servername As String, ByVal UserName As String, ByVal ParentMember As String, ByVal ParentType As String, ByVal ParentSubGroupMembers As String)
         Try
-            Me.eg.Rows.Add(Servername, UserName, ParentMember, ParentType, ParentSubGroupMembers)
+            Me.mdtMemberCache.Rows.Add(Servername, UserName, ParentMember, ParentType, ParentSubGroupMembers)
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "StoreGroupMembersToTable")
         End Try

@@ -536,11 +536,11 @@ Partial Public Class BuiltinReports
             'To get group member information
             If (IncludeMember = True) And (strObjectSIDValue <> UNKNOWN_ACCOUNT) Then
                 ' With IncludeMember on, groups and aliases are not written here. They are queued
-                ' in gg with their computed fields and written once their members are expanded.
+                ' in mlstPendingGroups with their computed fields and written once their members are expanded.
                 ' Users and well-known SIDs are written at once with an empty Members column.
                 If WindowsAccountType = "Group" Or WindowsAccountType = "Alias" Then
                     If disableflag = False Then
-                        gg.Add(New GroupMemeberInfo() With {.ServerName = servername, .strShareName = sharename, .strFolderName = foldername, .strFolderPath = folderpath, .strSidValue = strObjectSIDValue, .strPermission = permissionStringBuilder.ToString(), .strIsInherited = strInherited, .strApplyTo = strApplyTo, .strAccountType = strAccountTypeSIDValue, .strAccessType = strAccessType, .strObjectSIDValue = strObjectSIDCSV, .IncludegroupMembership = IncludeMembership, .objType = objectType})
+                        mlstPendingGroups.Add(New GroupMemeberInfo() With {.ServerName = servername, .strShareName = sharename, .strFolderName = foldername, .strFolderPath = folderpath, .strSidValue = strObjectSIDValue, .strPermission = permissionStringBuilder.ToString(), .strIsInherited = strInherited, .strApplyTo = strApplyTo, .strAccountType = strAccountTypeSIDValue, .strAccessType = strAccessType, .strObjectSIDValue = strObjectSIDCSV, .IncludegroupMembership = IncludeMembership, .objType = objectType})
                     End If
 
                 Else

@@ -4,7 +4,7 @@ Imports System.Security.Principal
 Imports System.Threading.Tasks.Dataflow
 
 Partial Public Class BuiltinReports
-    Dim eh As DataTable
+    Dim mdtNestedGroupMembers As DataTable
 
     Private gs As BufferBlock(Of FolderPipeline.FolderWorkItem)
     Private gt As ActionBlock(Of FolderPipeline.FolderWorkItem)
@@ -166,10 +166,10 @@ Partial Public Class BuiltinReports
 
     Private Sub StoreNestedGroupMembersToTable(ByVal servername As String, ByVal folderpath As String, ByVal objectname As String, ByVal groupname As String, ByVal tablename As String)
         Try
-            ' Values fill eh's columns by position, in the order the columns were added:
-            ' ServerName, SidValue, UserName, AccountType, Type(Inherited & Explicit). If eh has
+            ' Values fill mdtNestedGroupMembers's columns by position, in the order the columns were added:
+            ' ServerName, SidValue, UserName, AccountType, Type(Inherited & Explicit). If mdtNestedGroupMembers has
             ' fewer than five columns, the add throws and only a log entry is written.
-            eh.Rows.Add(New Object(4) {servername, folderpath, objectname, groupname, tablename})
+            mdtNestedGroupMembers.Rows.Add(New Object(4) {servername, folderpath, objectname, groupname, tablename})
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "StoreNestedGroupMembersToTable")
         End Try
@@ -180,35 +180,35 @@ Partial Public Class BuiltinReports
         Try
             ' Only missing columns are added, so repeated calls leave existing columns untouched
             ' and add no duplicates.
-            If Not eh.Columns.Contains("ServerName") Then
-                w8wOpZ = New DataColumn()
-                w8wOpZ.ColumnName = "ServerName"
-                w8wOpZ.DataType = Type.GetType("System.String")
-                eh.Columns.Add(w8wOpZ)
+            If Not mdtNestedGroupMembers.Columns.Contains("ServerName") Then
+                mobjNewColumn = New DataColumn()
+                mobjNewColumn.ColumnName = "ServerName"
+                mobjNewColumn.DataType = Type.GetType("System.String")
+                mdtNestedGroupMembers.Columns.Add(mobjNewColumn)
             End If
-            If Not eh.Columns.Contains("SidValue") Then
-                w8wOpZ = New DataColumn()
-                w8wOpZ.ColumnName = "SidValue"
-                w8wOpZ.DataType = Type.GetType("System.String")
-                eh.Columns.Add(w8wOpZ)
+            If Not mdtNestedGroupMembers.Columns.Contains("SidValue") Then
+                mobjNewColumn = New DataColumn()
+                mobjNewColumn.ColumnName = "SidValue"
+                mobjNewColumn.DataType = Type.GetType("System.String")
+                mdtNestedGroupMembers.Columns.Add(mobjNewColumn)
             End If
-            If Not eh.Columns.Contains("UserName") Then
-                w8wOpZ = New DataColumn()
-                w8wOpZ.ColumnName = "UserName"
-                w8wOpZ.DataType = Type.GetType("System.String")
-                eh.Columns.Add(w8wOpZ)
+            If Not mdtNestedGroupMembers.Columns.Contains("UserName") Then
+                mobjNewColumn = New DataColumn()
+                mobjNewColumn.ColumnName = "UserName"
+                mobjNewColumn.DataType = Type.GetType("System.String")
+                mdtNestedGroupMembers.Columns.Add(mobjNewColumn)
             End If
-            If Not eh.Columns.Contains("AccountType") Then
-                w8wOpZ = New DataColumn()
-                w8wOpZ.ColumnName = "AccountType"
-                w8wOpZ.DataType = Type.GetType("System.String")
-                eh.Columns.Add(w8wOpZ)
+            If Not mdtNestedGroupMembers.Columns.Contains("AccountType") Then
+                mobjNewColumn = New DataColumn()
+                mobjNewColumn.ColumnName = "AccountType"
+                mobjNewColumn.DataType = Type.GetType("System.String")
+                mdtNestedGroupMembers.Columns.Add(mobjNewColumn)
             End If
-            If Not eh.Columns.Contains("Type(Inherited & Explicit)") Then
-                w8wOpZ = New DataColumn()
-                w8wOpZ.ColumnName = "Type(Inherited & Explicit)"
-                w8wOpZ.DataType = Type.GetType("System.String")
-                eh.Columns.Add(w8wOpZ)
+            If Not mdtNestedGroupMembers.Columns.Contains("Type(Inherited & Explicit)") Then
+                mobjNewColumn = New DataColumn()
+                mobjNewColumn.ColumnName = "Type(Inherited & Explicit)"
+                mobjNewColumn.DataType = Type.GetType("System.String")
+                mdtNestedGroupMembers.Columns.Add(mobjNewColumn)
             End If
 
         Catch ex As Exception

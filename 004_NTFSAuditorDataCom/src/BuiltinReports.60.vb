@@ -106,7 +106,7 @@ Partial Public Class BuiltinReports
                     Return
                 End If
             End If
-            ' Groups are not expanded here. They are queued in gg together with the row data
+            ' Groups are not expanded here. They are queued in mlstPendingGroups together with the row data
             ' already computed for this entry.
             If (id = ObjectType.Group And Not strDomainAndName = UNKNOWN_ACCOUNT) Then
                 Dim objGroupMember As GroupMemeberInfo = New GroupMemeberInfo
@@ -123,7 +123,7 @@ Partial Public Class BuiltinReports
                 objGroupMember.strObjectSIDValue = strObjectSIDValue
                 objGroupMember.objType = id
                 objGroupMember.strDomainName = StrDomainName
-                gg.Add(objGroupMember)
+                mlstPendingGroups.Add(objGroupMember)
             ElseIf (id = ObjectType.User) Then
                 If Not String.IsNullOrEmpty(strAssLocation) Then
                     For Each strOU As KeyValuePair(Of String, DomainDCInfo) In mdictDomainControllers

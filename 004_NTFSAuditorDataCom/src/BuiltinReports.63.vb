@@ -52,9 +52,9 @@ Partial Public Class BuiltinReports
         Dim objReg As Object = Nothing
         Dim hKey As Object = Nothing
 
-        ' ef is shared across calls, so it is emptied first to keep members from a previous folder
+        ' mlstExpandedMembers is shared across calls, so it is emptied first to keep members from a previous folder
         ' out of this folder's rows.
-        ef.Clear()
+        mlstExpandedMembers.Clear()
         Dim strSingleAccRights As String = String.Empty
 
         Try
@@ -166,44 +166,44 @@ Partial Public Class BuiltinReports
                         ' below reads columns by position 2, 3 and 4. Those positions match
                         ' Members, MemberType and SubGroupMembers only while these five columns
                         ' are added in this order to a table with no other columns.
-                        If Not eg.Columns.Contains("ServerName") Then
-                            w8wOpZ = New DataColumn
-                            w8wOpZ.ColumnName = "ServerName"
-                            w8wOpZ.DataType = System.Type.GetType("System.String")
-                            eg.Columns.Add(w8wOpZ)
+                        If Not mdtMemberCache.Columns.Contains("ServerName") Then
+                            mobjNewColumn = New DataColumn
+                            mobjNewColumn.ColumnName = "ServerName"
+                            mobjNewColumn.DataType = System.Type.GetType("System.String")
+                            mdtMemberCache.Columns.Add(mobjNewColumn)
                         End If
-                        If Not eg.Columns.Contains("UserName") Then
-                            w8wOpZ = New DataColumn
-                            w8wOpZ.ColumnName = "UserName"
-                            w8wOpZ.DataType = System.Type.GetType("System.String")
-                            eg.Columns.Add(w8wOpZ)
+                        If Not mdtMemberCache.Columns.Contains("UserName") Then
+                            mobjNewColumn = New DataColumn
+                            mobjNewColumn.ColumnName = "UserName"
+                            mobjNewColumn.DataType = System.Type.GetType("System.String")
+                            mdtMemberCache.Columns.Add(mobjNewColumn)
                         End If
-                        If Not eg.Columns.Contains("Members") Then
-                            w8wOpZ = New DataColumn
-                            w8wOpZ.ColumnName = "Members"
-                            w8wOpZ.DataType = System.Type.GetType("System.String")
-                            eg.Columns.Add(w8wOpZ)
+                        If Not mdtMemberCache.Columns.Contains("Members") Then
+                            mobjNewColumn = New DataColumn
+                            mobjNewColumn.ColumnName = "Members"
+                            mobjNewColumn.DataType = System.Type.GetType("System.String")
+                            mdtMemberCache.Columns.Add(mobjNewColumn)
                         End If
-                        If Not eg.Columns.Contains("MemberType") Then
-                            w8wOpZ = New DataColumn
-                            w8wOpZ.ColumnName = "MemberType"
-                            w8wOpZ.DataType = System.Type.GetType("System.String")
-                            eg.Columns.Add(w8wOpZ)
+                        If Not mdtMemberCache.Columns.Contains("MemberType") Then
+                            mobjNewColumn = New DataColumn
+                            mobjNewColumn.ColumnName = "MemberType"
+                            mobjNewColumn.DataType = System.Type.GetType("System.String")
+                            mdtMemberCache.Columns.Add(mobjNewColumn)
                         End If
-                        If Not eg.Columns.Contains("SubGroupMembers") Then
-                            w8wOpZ = New DataColumn
-                            w8wOpZ.ColumnName = "SubGroupMembers"
-                            w8wOpZ.DataType = System.Type.GetType("System.String")
-                            eg.Columns.Add(w8wOpZ)
+                        If Not mdtMemberCache.Columns.Contains("SubGroupMembers") Then
+                            mobjNewColumn = New DataColumn
+                            mobjNewColumn.ColumnName = "SubGroupMembers"
+                            mobjNewColumn.DataType = System.Type.GetType("System.String")
+                            mdtMemberCache.Columns.Add(mobjNewColumn)
                         End If
 
-                        If eg.Rows.Count > 0 Then
+                        If mdtMemberCache.Rows.Count > 0 Then
                             ' Single quotes are doubled for the DataTable.Select expression, so
                             ' Sales'Team is matched as 'Sales''Team'. The key is server plus
                             ' account, so a group already expanded for this server is not queried
                             ' again.
                             Dim sSearchString As String = "ServerName ='" & Replace(strServerNameNew, "'", "''") & "' And  UserName = '" & Replace(strAccResolvedFrom, "'", "''") & "'"
-                            drFilter = eg.Select(sSearchString)
+                            drFilter = mdtMemberCache.Select(sSearchString)
                             If drFilter.Length > 0 Then
                                 blnIsMemberFound = True
                             Else
@@ -218,10 +218,10 @@ Partial Public Class BuiltinReports
                                 WriteGroupMembersToList(drFilter(j).Item(2), drFilter(j).Item(3), drFilter(j).Item(4))
                             Next
                         Else
-                            norUMZ = strAccResolvedFrom
-                            ' ef is emptied before GetMemberInformation so that it holds only this
+                            mstrMemberSid = strAccResolvedFrom
+                            ' mlstExpandedMembers is emptied before GetMemberInformation so that it holds only this
                             ' group's members.
-                            ef.Clear()
+                            mlstExpandedMembers.Clear()
                             GetMemberInformation(enumObjectType, strAccResolvedFrom, AssignedServerName)
                         End If
 
@@ -273,11 +273,11 @@ Partial Public Class BuiltinReports
                             If IncludeMember Then
                                 ' One row is stored per member. With no members, a single row is
                                 ' stored with empty member fields.
-                                If ef.Count > 0 Then
-                                    ' ef holds Object, so Members, Type and SubGroup are resolved
+                                If mlstExpandedMembers.Count > 0 Then
+                                    ' mlstExpandedMembers holds Object, so Members, Type and SubGroup are resolved
                                     ' by late binding at run time. An item without them throws,
                                     ' which ends this folder through the Catch.
-                                    For Each item In ef
+                                    For Each item In mlstExpandedMembers
                                         strMembers = item.Members
                                         strType = item.Type
                                         securityType = item.SubGroup
@@ -302,8 +302,8 @@ Partial Public Class BuiltinReports
                     Next
                 Else
                     If IncludeMember Then
-                        If ef.Count > 0 Then
-                            For Each item In ef
+                        If mlstExpandedMembers.Count > 0 Then
+                            For Each item In mlstExpandedMembers
                                 strMembers = item.Members
                                 strType = item.Type
                                 securityType = item.SubGroup
@@ -324,7 +324,7 @@ Partial Public Class BuiltinReports
                 End If
                 ' Cleared so that members and member fields from this entry are not written with
                 ' the next entry.
-                ef.Clear()
+                mlstExpandedMembers.Clear()
 
                 strMembers = String.Empty
                 strType = String.Empty

@@ -164,7 +164,7 @@ Partial Public Class BuiltinReports
         Dim objAccessMask As StringBuilder
         Dim strCsvAccessmaskArr As String()
         Dim x As String
-        ef.Clear()
+        mlstExpandedMembers.Clear()
         strReportFolderPath = ""
 
         Try
@@ -286,7 +286,7 @@ Partial Public Class BuiltinReports
                                                       strVulnerabilitiesFolder,
                                                         strShareServerPath, strPathName, strTrustee, objAccessMask.ToString(), strCsvIsInherited, strApplyDetails, strVulnerabilitiesDomain, strCsvPrivilege, strCsvUserNames, objAccessDetails.ToString(), strCsvFullNames.ToString(), strCsvEmpTitles.ToString(), strCsvDescriptions.ToString(), strReportFolderPath, False, "")
 
-                    ef.Clear()
+                    mlstExpandedMembers.Clear()
 
                     ' Cleared after each row so values do not leak into the next unknown entry.
                     strCsvFullNames = String.Empty

@@ -54,7 +54,7 @@ Partial Public Class BuiltinReports
         Dim drRows() As DataRow = Nothing
         Dim enumObjectType As NTFSSecurityManagementSuiteCommon.mGlob.ObjectType
         Dim subAcRule As Security.AccessControl.FileSystemAccessRule
-        ef.Clear()
+        mlstExpandedMembers.Clear()
         Dim strFileSystemType As String = ""
         Try
             ' Any non-blank text in CancelTextBox means the user asked to stop. mblnStopRequested carries that
@@ -183,7 +183,7 @@ Partial Public Class BuiltinReports
 
                 End If
                 'Clear the object permission obj
-                ef.Clear()
+                mlstExpandedMembers.Clear()
                 strDomainControllerName = String.Empty
                 strGroupAccountInfo = String.Empty
                 strMemberOf = String.Empty

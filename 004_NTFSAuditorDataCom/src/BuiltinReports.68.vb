@@ -70,9 +70,9 @@ Partial Public Class BuiltinReports
         Dim isState As Boolean = False
         Dim memrows() As DataRow = Nothing
         Dim strSourceInfo As String
-        ' ef holds the member list for the rule being processed. Clearing it here keeps members
+        ' mlstExpandedMembers holds the member list for the rule being processed. Clearing it here keeps members
         ' from a previous folder out of this one.
-        ef.Clear()
+        mlstExpandedMembers.Clear()
         Dim Plevel As String = ""
 
         Try
@@ -175,45 +175,45 @@ Partial Public Class BuiltinReports
                         ' Columns are added on first use. Item(2), Item(3) and Item(4) are read by
                         ' position below, so Members, MemberType and SubGroupMembers must keep
                         ' this order after ServerName and UserName.
-                        If eg.Columns.Contains("ServerName") = False Then
-                            w8wOpZ = New DataColumn()
-                            w8wOpZ.ColumnName = "ServerName"
-                            w8wOpZ.DataType = System.Type.GetType("System.String")
-                            eg.Columns.Add(w8wOpZ)
+                        If mdtMemberCache.Columns.Contains("ServerName") = False Then
+                            mobjNewColumn = New DataColumn()
+                            mobjNewColumn.ColumnName = "ServerName"
+                            mobjNewColumn.DataType = System.Type.GetType("System.String")
+                            mdtMemberCache.Columns.Add(mobjNewColumn)
                         End If
 
-                        If eg.Columns.Contains("UserName") = False Then
-                            w8wOpZ = New DataColumn()
-                            w8wOpZ.ColumnName = "UserName"
-                            w8wOpZ.DataType = System.Type.GetType("System.String")
-                            eg.Columns.Add(w8wOpZ)
+                        If mdtMemberCache.Columns.Contains("UserName") = False Then
+                            mobjNewColumn = New DataColumn()
+                            mobjNewColumn.ColumnName = "UserName"
+                            mobjNewColumn.DataType = System.Type.GetType("System.String")
+                            mdtMemberCache.Columns.Add(mobjNewColumn)
                         End If
 
-                        If eg.Columns.Contains("Members") = False Then
-                            w8wOpZ = New DataColumn()
-                            w8wOpZ.ColumnName = "Members"
-                            w8wOpZ.DataType = System.Type.GetType("System.String")
-                            eg.Columns.Add(w8wOpZ)
+                        If mdtMemberCache.Columns.Contains("Members") = False Then
+                            mobjNewColumn = New DataColumn()
+                            mobjNewColumn.ColumnName = "Members"
+                            mobjNewColumn.DataType = System.Type.GetType("System.String")
+                            mdtMemberCache.Columns.Add(mobjNewColumn)
                         End If
 
-                        If eg.Columns.Contains("MemberType") = False Then
-                            w8wOpZ = New DataColumn()
-                            w8wOpZ.ColumnName = "MemberType"
-                            w8wOpZ.DataType = System.Type.GetType("System.String")
-                            eg.Columns.Add(w8wOpZ)
+                        If mdtMemberCache.Columns.Contains("MemberType") = False Then
+                            mobjNewColumn = New DataColumn()
+                            mobjNewColumn.ColumnName = "MemberType"
+                            mobjNewColumn.DataType = System.Type.GetType("System.String")
+                            mdtMemberCache.Columns.Add(mobjNewColumn)
                         End If
-                        If eg.Columns.Contains("SubGroupMembers") = False Then
-                            w8wOpZ = New DataColumn()
-                            w8wOpZ.ColumnName = "SubGroupMembers"
-                            w8wOpZ.DataType = System.Type.GetType("System.String")
-                            eg.Columns.Add(w8wOpZ)
+                        If mdtMemberCache.Columns.Contains("SubGroupMembers") = False Then
+                            mobjNewColumn = New DataColumn()
+                            mobjNewColumn.ColumnName = "SubGroupMembers"
+                            mobjNewColumn.DataType = System.Type.GetType("System.String")
+                            mdtMemberCache.Columns.Add(mobjNewColumn)
                         End If
 
-                        If eg.Rows.Count > 0 Then
+                        If mdtMemberCache.Rows.Count > 0 Then
                             ' Single quotes are doubled for DataTable.Select filter syntax, e.g. a
                             ' name Sales'Team becomes Sales''Team.
                             strSourceInfo = "ServerName ='" & strServerName & "' And  UserName = '" & Replace(strUnResolvedSIDValue, "'", "''") & "'"
-                            memrows = eg.Select(strSourceInfo)
+                            memrows = mdtMemberCache.Select(strSourceInfo)
                             If memrows.Length > 0 Then
                                 isState = True
                             Else
@@ -228,10 +228,10 @@ Partial Public Class BuiltinReports
                                 WriteGroupMembersToList(memrows(i).Item(2), memrows(i).Item(3), memrows(i).Item(4))
                             Next
                         Else
-                            norUMZ = strUnResolvedSIDValue
-                            ' ef is emptied before the lookup so members of an earlier group are
+                            mstrMemberSid = strUnResolvedSIDValue
+                            ' mlstExpandedMembers is emptied before the lookup so members of an earlier group are
                             ' not reported under this account.
-                            ef.Clear()
+                            mlstExpandedMembers.Clear()
                             GetMemberInformation(mObjectType, strUnResolvedSIDValue, AssignedServerName)
                         End If
                     End If
@@ -289,9 +289,9 @@ Partial Public Class BuiltinReports
                                         ' With members found, one row is written per member.
                                         ' Otherwise one row is written for the account with empty
                                         ' member fields.
-                                        If ef.Count > 0 Then
-                                            For Each member As Object In ef
-                                                ' ef holds Object items read late-bound. Each item
+                                        If mlstExpandedMembers.Count > 0 Then
+                                            For Each member As Object In mlstExpandedMembers
+                                                ' mlstExpandedMembers holds Object items read late-bound. Each item
                                                 ' must expose Members, Type and SubGroup, or the
                                                 ' call fails at run time and ends this folder's
                                                 ' scan.
@@ -308,8 +308,8 @@ Partial Public Class BuiltinReports
                                     End If
                                 ElseIf ExceptionalPermission.Contains("Delete") = True Or ExceptionalPermission.Contains("Modify") = True Then
                                     If IncludeMember = True Then
-                                        If ef.Count > 0 Then
-                                            For Each member As Object In ef
+                                        If mlstExpandedMembers.Count > 0 Then
+                                            For Each member As Object In mlstExpandedMembers
                                                 strMembers = member.Members
                                                 strMemberType = member.Type
                                                 subgroupmembers = member.SubGroup
@@ -328,8 +328,8 @@ Partial Public Class BuiltinReports
                     Else
                         If String.Equals(ExceptionalPermission, "Full Control", StringComparison.InvariantCultureIgnoreCase) = True Then
                             If IncludeMember = True Then
-                                If ef.Count > 0 Then
-                                    For Each member As Object In ef
+                                If mlstExpandedMembers.Count > 0 Then
+                                    For Each member As Object In mlstExpandedMembers
                                         strMembers = member.Members
                                         strMemberType = member.Type
                                         subgroupmembers = member.SubGroup
@@ -343,8 +343,8 @@ Partial Public Class BuiltinReports
                             End If
                         ElseIf ExceptionalPermission.Contains("Delete") = True Or ExceptionalPermission.Contains("Modify") = True Then
                             If IncludeMember = True Then
-                                If ef.Count > 0 Then
-                                    For Each member As Object In ef
+                                If mlstExpandedMembers.Count > 0 Then
+                                    For Each member As Object In mlstExpandedMembers
                                         strMembers = member.Members
                                         strMemberType = member.Type
                                         subgroupmembers = member.SubGroup
@@ -359,7 +359,7 @@ Partial Public Class BuiltinReports
                         End If
                     End If
                     ' Member data is reset so the next rule does not inherit this rule's members.
-                    ef.Clear()
+                    mlstExpandedMembers.Clear()
                     strMembers = String.Empty
                     strMemberType = String.Empty
                     subgroupmembers = String.Empty

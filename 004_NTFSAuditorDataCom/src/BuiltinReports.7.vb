@@ -13,13 +13,13 @@ Partial Public Class BuiltinReports
     ''' <summary>
     ''' Expanded members of the entry currently being processed; cleared before each entry.
     ''' </summary>
-    Private ef As List(Of Object)
-    Private norUMZ As String
+    Private mlstExpandedMembers As List(Of Object)
+    Private mstrMemberSid As String
     ''' <summary>
     ''' Cache of already expanded members, filtered on its ServerName and UserName columns, where
     ''' UserName holds the SID.
     ''' </summary>
-    Private eg As DataTable
+    Private mdtMemberCache As DataTable
     ''' <summary>
     ''' For Report224, rows for folders that match their parent are written only while this is True.
     ''' </summary>
@@ -28,7 +28,7 @@ Partial Public Class BuiltinReports
     ''' <summary>
     ''' Entries waiting to be expanded by the two GetListedMemberInformation methods.
     ''' </summary>
-    Private gg As New List(Of GroupMemeberInfo)
+    Private mlstPendingGroups As New List(Of GroupMemeberInfo)
 
     Private gk As BufferBlock(Of FolderPipeline.FolderWorkItem)
     Private gl As ActionBlock(Of FolderPipeline.FolderWorkItem)
@@ -196,8 +196,8 @@ Partial Public Class BuiltinReports
     End Function
 
     ''' <summary>
-    ''' Expands each entry of gg into its group members and writes the rows through HvlfW. Nothing
-    ''' happens when gg is empty.
+    ''' Expands each entry of mlstPendingGroups into its group members and writes the rows through StoreFolderSecurity. Nothing
+    ''' happens when mlstPendingGroups is empty.
     ''' </summary>
     Private Sub GetListedMemberInformation(ByVal strValue As String)
 
@@ -207,7 +207,7 @@ Partial Public Class BuiltinReports
 
         Try
 
-            If (gg.Count > 0) Then
+            If (mlstPendingGroups.Count > 0) Then
 
                 Dim blnSqlOpened As Boolean = False
                 Dim sqlConn As SqlConnection = Nothing
@@ -229,18 +229,18 @@ Partial Public Class BuiltinReports
                 If (blnOleDbOpened = True) Or (blnSqlOpened = True) Then
 
                     Dim memberInfo As GroupMemeberInfo
-                    For Each memberInfo In gg
+                    For Each memberInfo In mlstPendingGroups
                         If KwjSK() Then
 
-                            ' While eg has no rows, blnCached is never set and stays False, so
+                            ' While mdtMemberCache has no rows, blnCached is never set and stays False, so
                             ' every member is resolved through GetMemberInformation.
-                            If (eg.Rows.Count > 0) Then
+                            If (mdtMemberCache.Rows.Count > 0) Then
                                 ' DataTable.Select parses a filter with single-quoted literals, so
                                 ' each ' in the server name or SID is doubled; a value a'b becomes
                                 ' 'a''b'. Without this, such a value would break or change the
                                 ' expression.
                                 Dim strFilter As String = "ServerName ='" & Replace(memberInfo.ServerName, "'", "''") & "' And  UserName = '" & Replace(memberInfo.strSidValue, "'", "''") & "'"
-                                memberRows = eg.Select(strFilter)
+                                memberRows = mdtMemberCache.Select(strFilter)
                                 If (memberRows.Length > 0) Then
                                     blnCached = True
                                 Else
@@ -249,29 +249,29 @@ Partial Public Class BuiltinReports
                             End If
 
                             If (blnCached = True) Then
-                                norUMZ = memberInfo.strSidValue
-                                ' ef is cleared before each member so that the rows written below
-                                ' belong to this member only. norUMZ holds the member's SID while
-                                ' ef is being filled.
-                                ef.Clear()
+                                mstrMemberSid = memberInfo.strSidValue
+                                ' mlstExpandedMembers is cleared before each member so that the rows written below
+                                ' belong to this member only. mstrMemberSid holds the member's SID while
+                                ' mlstExpandedMembers is being filled.
+                                mlstExpandedMembers.Clear()
                                 Dim intRow As Integer
                                 For intRow = 0 To memberRows.Length - 1
-                                    ' Cached rows hand their columns 2, 3 and 4 to CRpFLZ, so eg
+                                    ' Cached rows hand their columns 2, 3 and 4 to WriteGroupMembersToList, so mdtMemberCache
                                     ' must keep those three columns at those positions.
                                     WriteGroupMembersToList(memberRows(intRow).Item(2), memberRows(intRow).Item(3), memberRows(intRow).Item(4))
                                 Next
                             Else
-                                norUMZ = memberInfo.strSidValue
+                                mstrMemberSid = memberInfo.strSidValue
 
-                                ef.Clear()
+                                mlstExpandedMembers.Clear()
                                 GetMemberInformation(mGlob.ObjectType.Group, memberInfo.strSidValue, memberInfo.ServerName)
                             End If
 
                             ' Writes one row per expanded member. An entry with nothing expanded
                             ' still gets a single row with empty group name, type and subgroup.
-                            If (ef.Count > 0) Then
-                                For Each memberItem As Object In ef
-                                    ' Items in ef are read late-bound, so whatever CRpFLZ and
+                            If (mlstExpandedMembers.Count > 0) Then
+                                For Each memberItem As Object In mlstExpandedMembers
+                                    ' Items in mlstExpandedMembers are read late-bound, so whatever WriteGroupMembersToList and
                                     ' GetMemberInformation add must expose Members, Type and
                                     ' SubGroup. A missing member throws, and the catch then ends
                                     ' the whole batch.
@@ -1198,7 +1198,7 @@ Partial Public Class BuiltinReports
 
         Try
 
-            If (gg.Count > 0) Then
+            If (mlstPendingGroups.Count > 0) Then
 
                 Dim blnSqlOpened As Boolean = False
                 Dim sqlConn As SqlConnection = Nothing
@@ -1217,14 +1217,14 @@ Partial Public Class BuiltinReports
                 If (blnOleDbOpened = True) Or (blnSqlOpened = True) Then
 
                     Dim memberInfo As GroupMemeberInfo
-                    For Each memberInfo In gg
+                    For Each memberInfo In mlstPendingGroups
                         If KwjSK() Then
 
-                            If (eg.Rows.Count > 0) Then
+                            If (mdtMemberCache.Rows.Count > 0) Then
                                 ' Single quotes are doubled for the DataTable.Select literal, as
                                 ' in GetListedMemberInformation.
                                 Dim strFilter As String = "ServerName ='" & Replace(memberInfo.ServerName, "'", "''") & "' And  UserName = '" & Replace(memberInfo.strSidValue, "'", "''") & "'"
-                                memberRows = eg.Select(strFilter)
+                                memberRows = mdtMemberCache.Select(strFilter)
                                 If (memberRows.Length > 0) Then
                                     blnCached = True
                                 Else
@@ -1233,21 +1233,21 @@ Partial Public Class BuiltinReports
                             End If
 
                             If (blnCached = True) Then
-                                norUMZ = memberInfo.strSidValue
-                                ef.Clear()
+                                mstrMemberSid = memberInfo.strSidValue
+                                mlstExpandedMembers.Clear()
                                 Dim intRow As Integer
                                 For intRow = 0 To memberRows.Length - 1
                                     WriteGroupMembersToList(memberRows(intRow).Item(2), memberRows(intRow).Item(3), memberRows(intRow).Item(4))
                                 Next
                             Else
-                                norUMZ = memberInfo.strSidValue
+                                mstrMemberSid = memberInfo.strSidValue
 
-                                ef.Clear()
+                                mlstExpandedMembers.Clear()
                                 GetMemberInformation(mGlob.ObjectType.Group, memberInfo.strSidValue, memberInfo.ServerName)
                             End If
 
-                            If (ef.Count > 0) Then
-                                For Each memberItem As Object In ef
+                            If (mlstExpandedMembers.Count > 0) Then
+                                For Each memberItem As Object In mlstExpandedMembers
                                     GroupName = memberItem.Members
                                     GroupType = memberItem.Type
                                     SubGroup = memberItem.SubGroup

@@ -86,7 +86,7 @@ Partial Public Class BuiltinReports
                     TranslateAccountSid(sidMember, AssignedServerName, strMemberName, sidMemberType, "")
                     ' Cleared for every account, so member records of a previous group never
                     ' attach to another account's rows.
-                    ef.Clear()
+                    mlstExpandedMembers.Clear()
 
                     ' These stay empty unless a member record overwrites them, so rows without
                     ' member records store empty member fields.
@@ -97,45 +97,45 @@ Partial Public Class BuiltinReports
                     exists = False
                     totalRow = Nothing
                     If IncludeMember AndAlso ((sidMemberType = "Group") Or (sidMemberType = "Alias")) Then
-                        If Not eg.Columns.Contains("ServerName") Then
-                            w8wOpZ = New DataColumn()
-                            w8wOpZ.ColumnName = "ServerName"
-                            w8wOpZ.DataType = System.Type.GetType("System.String")
-                            eg.Columns.Add(w8wOpZ)
+                        If Not mdtMemberCache.Columns.Contains("ServerName") Then
+                            mobjNewColumn = New DataColumn()
+                            mobjNewColumn.ColumnName = "ServerName"
+                            mobjNewColumn.DataType = System.Type.GetType("System.String")
+                            mdtMemberCache.Columns.Add(mobjNewColumn)
                         End If
-                        If Not eg.Columns.Contains("UserName") Then
-                            w8wOpZ = New DataColumn()
-                            w8wOpZ.ColumnName = "UserName"
-                            w8wOpZ.DataType = System.Type.GetType("System.String")
-                            eg.Columns.Add(w8wOpZ)
-                        End If
-
-                        If Not eg.Columns.Contains("Members") Then
-                            w8wOpZ = New DataColumn()
-                            w8wOpZ.ColumnName = "Members"
-                            w8wOpZ.DataType = System.Type.GetType("System.String")
-                            eg.Columns.Add(w8wOpZ)
+                        If Not mdtMemberCache.Columns.Contains("UserName") Then
+                            mobjNewColumn = New DataColumn()
+                            mobjNewColumn.ColumnName = "UserName"
+                            mobjNewColumn.DataType = System.Type.GetType("System.String")
+                            mdtMemberCache.Columns.Add(mobjNewColumn)
                         End If
 
-                        If Not eg.Columns.Contains("MemberType") Then
-                            w8wOpZ = New DataColumn()
-                            w8wOpZ.ColumnName = "MemberType"
-                            w8wOpZ.DataType = System.Type.GetType("System.String")
-                            eg.Columns.Add(w8wOpZ)
+                        If Not mdtMemberCache.Columns.Contains("Members") Then
+                            mobjNewColumn = New DataColumn()
+                            mobjNewColumn.ColumnName = "Members"
+                            mobjNewColumn.DataType = System.Type.GetType("System.String")
+                            mdtMemberCache.Columns.Add(mobjNewColumn)
                         End If
-                        If Not eg.Columns.Contains("SubGroupMembers") Then
-                            w8wOpZ = New DataColumn()
-                            w8wOpZ.ColumnName = "SubGroupMembers"
-                            w8wOpZ.DataType = System.Type.GetType("System.String")
-                            eg.Columns.Add(w8wOpZ)
+
+                        If Not mdtMemberCache.Columns.Contains("MemberType") Then
+                            mobjNewColumn = New DataColumn()
+                            mobjNewColumn.ColumnName = "MemberType"
+                            mobjNewColumn.DataType = System.Type.GetType("System.String")
+                            mdtMemberCache.Columns.Add(mobjNewColumn)
+                        End If
+                        If Not mdtMemberCache.Columns.Contains("SubGroupMembers") Then
+                            mobjNewColumn = New DataColumn()
+                            mobjNewColumn.ColumnName = "SubGroupMembers"
+                            mobjNewColumn.DataType = System.Type.GetType("System.String")
+                            mdtMemberCache.Columns.Add(mobjNewColumn)
                         End If
                         ' With an empty cache, exists stays False, so the first group seen always
                         ' goes through GetMemberInformation.
-                        If eg.Rows.Count > 0 Then
+                        If mdtMemberCache.Rows.Count > 0 Then
                             ' Apostrophes in the member name are doubled because single quotes
                             ' delimit literals in DataTable.Select expressions.
                             strFilter = "ServerName ='" & AssignedServerName & "' And  UserName = '" & Replace(strMemberName, "'", "''") & "'"
-                            totalRow = eg.Select(strFilter)
+                            totalRow = mdtMemberCache.Select(strFilter)
                             If totalRow.Length > 0 Then
                                 exists = True
                             Else
@@ -145,14 +145,14 @@ Partial Public Class BuiltinReports
                         If exists Then
                             For j As Integer = 0 To totalRow.Length - 1
                                 ' Columns are read by position. Indexes 2, 3 and 4 are Members,
-                                ' MemberType and SubGroupMembers only while eg's first five
+                                ' MemberType and SubGroupMembers only while mdtMemberCache's first five
                                 ' columns are added in the order above. Adding or reordering a
                                 ' column before them changes what is passed here.
                                 WriteGroupMembersToList(totalRow(j)(2), totalRow(j)(3), totalRow(j)(4))
                             Next
                         Else
-                            norUMZ = strMemberName
-                            ef.Clear()
+                            mstrMemberSid = strMemberName
+                            mlstExpandedMembers.Clear()
                             GetMemberInformation(ObjectType.User, strMemberName, AssignedServerName)
                         End If
                     End If
@@ -193,11 +193,11 @@ Partial Public Class BuiltinReports
                     End If
                     If IsFullControlPermission(varTempSTr) Then
                     End If
-                    ' One row is written per member record in ef, or a single row with empty
-                    ' member fields when ef is empty.
+                    ' One row is written per member record in mlstExpandedMembers, or a single row with empty
+                    ' member fields when mlstExpandedMembers is empty.
                     If IsArrayEmpty(varTempSTr) Then
-                        If ef.Count > 0 Then
-                            For Each colRecord As Object In ef
+                        If mlstExpandedMembers.Count > 0 Then
+                            For Each colRecord As Object In mlstExpandedMembers
                                 dyMem = colRecord.Members
                                 dyMemType = colRecord.Type
                                 Subgr = colRecord.SubGroup
@@ -207,8 +207,8 @@ Partial Public Class BuiltinReports
                             [Of](mstrPermissionTable, AssignedServerName, ShareFolder, parent, Path, strMemberName, "Full control", "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
                         End If
                     Else
-                        If ef.Count > 0 Then
-                            For Each colRecord As Object In ef
+                        If mlstExpandedMembers.Count > 0 Then
+                            For Each colRecord As Object In mlstExpandedMembers
                                 dyMem = colRecord.Members
                                 dyMemType = colRecord.Type
                                 Subgr = colRecord.SubGroup

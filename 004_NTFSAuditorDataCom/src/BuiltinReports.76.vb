@@ -62,9 +62,9 @@ Partial Public Class BuiltinReports
         memberOption = New StringBuilder
         hasCachedMembers = False
         matchedRows = Nothing
-        ' ef is cleared here and again after every rule, so members collected for one rule
+        ' mlstExpandedMembers is cleared here and again after every rule, so members collected for one rule
         ' never appear in the rows of the next.
-        ef.Clear()
+        mlstExpandedMembers.Clear()
         permissionText = ""
 
         Try
@@ -185,51 +185,51 @@ Partial Public Class BuiltinReports
                     'a datatable. Using that datatable get the members for the group.
 
                     'create the datacolumn if it is not existing.
-                    If Not eg.Columns.Contains("ServerName") Then
-                        w8wOpZ = New DataColumn
-                        w8wOpZ.ColumnName = "ServerName"
-                        w8wOpZ.DataType = System.Type.GetType("System.String")
-                        eg.Columns.Add(w8wOpZ)
+                    If Not mdtMemberCache.Columns.Contains("ServerName") Then
+                        mobjNewColumn = New DataColumn
+                        mobjNewColumn.ColumnName = "ServerName"
+                        mobjNewColumn.DataType = System.Type.GetType("System.String")
+                        mdtMemberCache.Columns.Add(mobjNewColumn)
                     End If
 
                     'create the datacolumn if it is not existing.
-                    If Not eg.Columns.Contains("UserName") Then
-                        w8wOpZ = New DataColumn
-                        w8wOpZ.ColumnName = "UserName"
-                        w8wOpZ.DataType = System.Type.GetType("System.String")
-                        eg.Columns.Add(w8wOpZ)
+                    If Not mdtMemberCache.Columns.Contains("UserName") Then
+                        mobjNewColumn = New DataColumn
+                        mobjNewColumn.ColumnName = "UserName"
+                        mobjNewColumn.DataType = System.Type.GetType("System.String")
+                        mdtMemberCache.Columns.Add(mobjNewColumn)
                     End If
 
-                    If Not eg.Columns.Contains("Members") Then
-                        w8wOpZ = New DataColumn
-                        w8wOpZ.ColumnName = "Members"
-                        w8wOpZ.DataType = System.Type.GetType("System.String")
-                        eg.Columns.Add(w8wOpZ)
-                    End If
-
-                    'create the datacolumn if it is not existing.
-                    If Not eg.Columns.Contains("MemberType") Then
-                        w8wOpZ = New DataColumn
-                        w8wOpZ.ColumnName = "MemberType"
-                        w8wOpZ.DataType = System.Type.GetType("System.String")
-                        eg.Columns.Add(w8wOpZ)
+                    If Not mdtMemberCache.Columns.Contains("Members") Then
+                        mobjNewColumn = New DataColumn
+                        mobjNewColumn.ColumnName = "Members"
+                        mobjNewColumn.DataType = System.Type.GetType("System.String")
+                        mdtMemberCache.Columns.Add(mobjNewColumn)
                     End If
 
                     'create the datacolumn if it is not existing.
-                    If Not eg.Columns.Contains("SubGroupMembers") Then
-                        w8wOpZ = New DataColumn
-                        w8wOpZ.ColumnName = "SubGroupMembers"
-                        w8wOpZ.DataType = System.Type.GetType("System.String")
-                        eg.Columns.Add(w8wOpZ)
+                    If Not mdtMemberCache.Columns.Contains("MemberType") Then
+                        mobjNewColumn = New DataColumn
+                        mobjNewColumn.ColumnName = "MemberType"
+                        mobjNewColumn.DataType = System.Type.GetType("System.String")
+                        mdtMemberCache.Columns.Add(mobjNewColumn)
+                    End If
+
+                    'create the datacolumn if it is not existing.
+                    If Not mdtMemberCache.Columns.Contains("SubGroupMembers") Then
+                        mobjNewColumn = New DataColumn
+                        mobjNewColumn.ColumnName = "SubGroupMembers"
+                        mobjNewColumn.DataType = System.Type.GetType("System.String")
+                        mdtMemberCache.Columns.Add(mobjNewColumn)
                     End If
 
                     'filter the datatable based on server name and user name.
-                    If eg.Rows.Count > 0 Then
+                    If mdtMemberCache.Rows.Count > 0 Then
                         ' Single quotes are doubled because DataTable.Select expressions use
                         ' them as string delimiters. For example, a name Sales'Team becomes
                         ' 'Sales''Team'.
                         Dim filterExpression As String = "ServerName ='" & Replace(serverName, "'", "''") & "' And  UserName = '" & Replace(accountName, "'", "''") & "'"
-                        matchedRows = eg.Select(filterExpression)
+                        matchedRows = mdtMemberCache.Select(filterExpression)
                         If matchedRows.Length > 0 Then
                             hasCachedMembers = True
                         Else
@@ -249,8 +249,8 @@ Partial Public Class BuiltinReports
                     Else
                         ' The member list starts empty before GetMemberInformation is called
                         ' for this group.
-                        norUMZ = accountName
-                        ef.Clear()
+                        mstrMemberSid = accountName
+                        mlstExpandedMembers.Clear()
                         GetMemberInformation(objectTypeValue, accountName, AssignedServerName)
                     End If
                 End If
@@ -293,8 +293,8 @@ Partial Public Class BuiltinReports
                 ' Group members give one row each. With no members, or when IncludeMember is
                 ' off, a single row is written with empty member fields.
                 If IncludeMember Then
-                    If ef.Count > 0 Then
-                        For Each groupMember As Object In ef
+                    If mlstExpandedMembers.Count > 0 Then
+                        For Each groupMember As Object In mlstExpandedMembers
                             memberName = groupMember.Members
                             memberType = groupMember.Type
                             subGroupName = groupMember.SubGroup
@@ -309,7 +309,7 @@ Partial Public Class BuiltinReports
                     StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, AssignedServerName, shareName, displayPath, folderPath, accountName, permissionBuilder.ToString, inherited, applyTo, _
                        objectTypeText, accessType, accountState, appendBuilder.ToString(), memberName.ToString, memberType.ToString, subGroupName.ToString, permissionText, False, "")
                 End If
-                ef.Clear()
+                mlstExpandedMembers.Clear()
                 ' The member fields are cleared so the single-row branch writes blanks rather
                 ' than the last member of an earlier group.
                 memberName = String.Empty

@@ -172,7 +172,7 @@ NextRecord:
             For i = 0 To arrFolders.GetUpperBound(0) - 1
                 ' Group and member collections are reset per folder, so each folder's member
                 ' details are saved from its own collection.
-                gg.Clear()
+                mlstPendingGroups.Clear()
                 mdictMembershipAccounts.Clear()
                 IsCollectionUpdated = False
                 IncludeUpto = arrIncludeUpto(i)
