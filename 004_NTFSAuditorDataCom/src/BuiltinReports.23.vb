@@ -14,8 +14,8 @@ Imports Pelvera.NTFSAuditor.DynamicAccessControl
 Imports NTFSSecurityManagementSuiteCommon
 Partial Public Class BuiltinReports
 
-    Private go As BufferBlock(Of PowerSearchFolderItem)
-    Private ku2yQZ As ActionBlock(Of PowerSearchFolderItem)
+    Private mPowerSearchBuffer As BufferBlock(Of PowerSearchFolderItem)
+    Private mPowerSearchAction As ActionBlock(Of PowerSearchFolderItem)
 
     Private Function StoreFilePropertiesSQL(StrTableName As String, strhostname As String, strsharename As String, strfilefoldername As String, strFileFolderType As String, strfullpath As String, strowner As String, blnEnumSubfolder As Boolean) As Boolean
         StoreFilePropertiesSQL = False
@@ -207,9 +207,9 @@ Partial Public Class BuiltinReports
 
     Private Sub LinkToPowerSearchDetails()
         Try
-            Me.go = New BufferBlock(Of PowerSearchFolderItem)(New DataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount})
-            Me.ku2yQZ = New ActionBlock(Of PowerSearchFolderItem)(New Func(Of PowerSearchFolderItem, Task)(AddressOf TraverseFolderDetailsForPowerSearch), New ExecutionDataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
-            go.LinkTo(ku2yQZ, New DataflowLinkOptions With {.PropagateCompletion = True})
+            Me.mPowerSearchBuffer = New BufferBlock(Of PowerSearchFolderItem)(New DataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount})
+            Me.mPowerSearchAction = New ActionBlock(Of PowerSearchFolderItem)(New Func(Of PowerSearchFolderItem, Task)(AddressOf TraverseFolderDetailsForPowerSearch), New ExecutionDataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
+            mPowerSearchBuffer.LinkTo(mPowerSearchAction, New DataflowLinkOptions With {.PropagateCompletion = True})
         Catch ex As Exception
             Call WriteToLog(Err.Number, ex.Message, "Built-in Reports", "LinkToPowerSearchDetails")
         End Try

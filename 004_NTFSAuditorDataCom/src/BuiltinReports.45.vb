@@ -26,11 +26,11 @@ Imports NTFSAuditorDataComFunctions
 Partial Public Class BuiltinReports
 
     ''' <summary>
-    ''' Items posted here flow on to gr once LinkToShareFolderFileDetails has linked the two
+    ''' Items posted here flow on to mShareFolderAction once LinkToShareFolderFileDetails has linked the two
     ''' blocks.
     ''' </summary>
-    Private eg5ivZ As BufferBlock(Of FolderPipeline.FolderWorkItem)
-    Private gr As ActionBlock(Of FolderPipeline.FolderWorkItem)
+    Private mShareFolderBuffer As BufferBlock(Of FolderPipeline.FolderWorkItem)
+    Private mShareFolderAction As ActionBlock(Of FolderPipeline.FolderWorkItem)
 
     ''' <summary>
     ''' Inserts one permission row into StoreTable. SecFolderPath receives the path produced by
@@ -242,16 +242,16 @@ Partial Public Class BuiltinReports
         Dim e As Exception
         Try
             ' Both blocks are bounded to Environment.ProcessorCount. On 8 cores, for example,
-            ' up to 8 items wait in eg5ivZ, 8 wait in gr and 8 run at once. When the buffer is
+            ' up to 8 items wait in mShareFolderBuffer, 8 wait in mShareFolderAction and 8 run at once. When the buffer is
             ' full, SendAsync waits and Post returns False.
-            eg5ivZ = New BufferBlock(Of FolderPipeline.FolderWorkItem)(New DataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount})
+            mShareFolderBuffer = New BufferBlock(Of FolderPipeline.FolderWorkItem)(New DataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount})
             ' With MaxDegreeOfParallelism above 1 the handler runs on several threads at once,
             ' so any field it touches is shared between them.
-            gr = New ActionBlock(Of FolderPipeline.FolderWorkItem)(New Func(Of FolderPipeline.FolderWorkItem, Task)(AddressOf LinkToShareFolderDetailsAsync), New ExecutionDataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
-            ' PropagateCompletion lets Complete on eg5ivZ complete gr after gr has drained,
-            ' and passes a fault on as well. gr.Completion therefore marks the end of all
+            mShareFolderAction = New ActionBlock(Of FolderPipeline.FolderWorkItem)(New Func(Of FolderPipeline.FolderWorkItem, Task)(AddressOf LinkToShareFolderDetailsAsync), New ExecutionDataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
+            ' PropagateCompletion lets Complete on mShareFolderBuffer complete mShareFolderAction after mShareFolderAction has drained,
+            ' and passes a fault on as well. mShareFolderAction.Completion therefore marks the end of all
             ' queued work.
-            eg5ivZ.LinkTo(gr, New DataflowLinkOptions() With {.PropagateCompletion = True})
+            mShareFolderBuffer.LinkTo(mShareFolderAction, New DataflowLinkOptions() With {.PropagateCompletion = True})
         Catch ex As Exception
             e = ex
             WriteToLog(Err.Number, e.Message, "Built-in Reports", "LinkToShareFolderFileDetails")

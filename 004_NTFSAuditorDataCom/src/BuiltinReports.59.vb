@@ -6,8 +6,8 @@ Imports System.Threading.Tasks.Dataflow
 Partial Public Class BuiltinReports
     Dim mdtNestedGroupMembers As DataTable
 
-    Private gs As BufferBlock(Of FolderPipeline.FolderWorkItem)
-    Private gt As ActionBlock(Of FolderPipeline.FolderWorkItem)
+    Private mNestedGroupFolderBuffer As BufferBlock(Of FolderPipeline.FolderWorkItem)
+    Private mNestedGroupFolderAction As ActionBlock(Of FolderPipeline.FolderWorkItem)
 
     Public Sub InitLog()
         ' Any failure here is ignored, so a log that cannot be opened causes no error, and
@@ -237,12 +237,12 @@ Partial Public Class BuiltinReports
             ' With a bounded capacity, Post returns False when the buffer is full, while SendAsync
             ' waits for free space. For example, on 8 processors at most 8 items can wait in the
             ' buffer and 8 in the action block, with up to 8 running at once.
-            gs = New BufferBlock(Of FolderPipeline.FolderWorkItem)(New DataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount})
-            gt = New ActionBlock(Of FolderPipeline.FolderWorkItem)(New Func(Of FolderPipeline.FolderWorkItem, Task)(AddressOf ProcessNestedGroupFolderItem), New ExecutionDataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
+            mNestedGroupFolderBuffer = New BufferBlock(Of FolderPipeline.FolderWorkItem)(New DataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount})
+            mNestedGroupFolderAction = New ActionBlock(Of FolderPipeline.FolderWorkItem)(New Func(Of FolderPipeline.FolderWorkItem, Task)(AddressOf ProcessNestedGroupFolderItem), New ExecutionDataflowBlockOptions() With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
 
-            ' Completing gs also completes gt once the buffered items have drained, so callers can
-            ' wait on gt.Completion.
-            gs.LinkTo(gt, New DataflowLinkOptions() With {.PropagateCompletion = True})
+            ' Completing mNestedGroupFolderBuffer also completes mNestedGroupFolderAction once the buffered items have drained, so callers can
+            ' wait on mNestedGroupFolderAction.Completion.
+            mNestedGroupFolderBuffer.LinkTo(mNestedGroupFolderAction, New DataflowLinkOptions() With {.PropagateCompletion = True})
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "LinkToNestedGroupsFolderDetails")
         End Try

@@ -30,11 +30,11 @@ Partial Public Class BuiltinReports
     ''' </summary>
     Private mlstPendingGroups As New List(Of GroupMemeberInfo)
 
-    Private gk As BufferBlock(Of FolderPipeline.FolderWorkItem)
-    Private gl As ActionBlock(Of FolderPipeline.FolderWorkItem)
+    Private mEffectiveFolderBuffer As BufferBlock(Of FolderPipeline.FolderWorkItem)
+    Private mEffectiveFolderAction As ActionBlock(Of FolderPipeline.FolderWorkItem)
 
-    Private gm As BufferBlock(Of FolderPipeline.FolderWorkItem)
-    Private gn As ActionBlock(Of FolderPipeline.FolderWorkItem)
+    Private mEffectiveFileBuffer As BufferBlock(Of FolderPipeline.FolderWorkItem)
+    Private mEffectiveFileAction As ActionBlock(Of FolderPipeline.FolderWorkItem)
 
 #End Region
 
@@ -326,18 +326,18 @@ Partial Public Class BuiltinReports
     End Function
 
     ''' <summary>
-    ''' Waits until every folder item sent to gk has been processed.
+    ''' Waits until every folder item sent to mEffectiveFolderBuffer has been processed.
     ''' </summary>
     Public Async Function EffectiveFolderWaitAll() As Task
 
         Try
-            ' Complete stops gk from accepting items, so anything offered after this is declined.
-            ' Awaiting gl.Completion then waits until every buffered item has been handled. gk and
-            ' gl must already exist from LinkToEffectivePermFolderDetails, otherwise the resulting
-            ' exception is only logged. A fault inside gl is rethrown by the Await and likewise
+            ' Complete stops mEffectiveFolderBuffer from accepting items, so anything offered after this is declined.
+            ' Awaiting mEffectiveFolderAction.Completion then waits until every buffered item has been handled. mEffectiveFolderBuffer and
+            ' mEffectiveFolderAction must already exist from LinkToEffectivePermFolderDetails, otherwise the resulting
+            ' exception is only logged. A fault inside mEffectiveFolderAction is rethrown by the Await and likewise
             ' only logged.
-            gk.Complete()
-            Await gl.Completion
+            mEffectiveFolderBuffer.Complete()
+            Await mEffectiveFolderAction.Completion
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "EffectiveFolderWaitAll")
         End Try
@@ -350,13 +350,13 @@ Partial Public Class BuiltinReports
         Try
             ' Both blocks are bounded to Environment.ProcessorCount items. The action block counts
             ' the items it is running against that bound and runs up to that many at once. On an
-            ' 8-core machine that is at most 8 items in gl and 8 waiting in gk. Once both are
-            ' full, Post on gk returns False and SendAsync waits for room.
-            gk = New BufferBlock(Of FolderPipeline.FolderWorkItem)(New DataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount})
-            gl = New ActionBlock(Of FolderPipeline.FolderWorkItem)(AddressOf TraverseEffectivePermissionFolderDetails, New ExecutionDataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
-            ' PropagateCompletion makes gl complete once gk has been completed and drained, which
+            ' 8-core machine that is at most 8 items in mEffectiveFolderAction and 8 waiting in mEffectiveFolderBuffer. Once both are
+            ' full, Post on mEffectiveFolderBuffer returns False and SendAsync waits for room.
+            mEffectiveFolderBuffer = New BufferBlock(Of FolderPipeline.FolderWorkItem)(New DataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount})
+            mEffectiveFolderAction = New ActionBlock(Of FolderPipeline.FolderWorkItem)(AddressOf TraverseEffectivePermissionFolderDetails, New ExecutionDataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
+            ' PropagateCompletion makes mEffectiveFolderAction complete once mEffectiveFolderBuffer has been completed and drained, which
             ' is what EffectiveFolderWaitAll awaits.
-            gk.LinkTo(gl, New DataflowLinkOptions With {.PropagateCompletion = True})
+            mEffectiveFolderBuffer.LinkTo(mEffectiveFolderAction, New DataflowLinkOptions With {.PropagateCompletion = True})
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "LinkToEffectivePermFolderDetails")
         End Try
@@ -938,15 +938,15 @@ Partial Public Class BuiltinReports
     End Function
 
     ''' <summary>
-    ''' Waits until every file item sent to gm has been processed.
+    ''' Waits until every file item sent to mEffectiveFileBuffer has been processed.
     ''' </summary>
     Public Async Function EffectiveFileDetails() As Task
         Try
 
-            ' Same rule as EffectiveFolderWaitAll: gm and gn must exist from
+            ' Same rule as EffectiveFolderWaitAll: mEffectiveFileBuffer and mEffectiveFileAction must exist from
             ' LinkToEffectiveFileDetails, and after Complete no further file items are accepted.
-            gm.Complete()
-            Await gn.Completion
+            mEffectiveFileBuffer.Complete()
+            Await mEffectiveFileAction.Completion
 
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "EffectiveFileDetails")
@@ -957,11 +957,11 @@ Partial Public Class BuiltinReports
 
         Try
 
-            gm = New BufferBlock(Of FolderPipeline.FolderWorkItem)(New DataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount})
+            mEffectiveFileBuffer = New BufferBlock(Of FolderPipeline.FolderWorkItem)(New DataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount})
             ' Same bounds as the folder pipeline: at most Environment.ProcessorCount items running
-            ' in gn and as many again waiting in gm.
-            gn = New ActionBlock(Of FolderPipeline.FolderWorkItem)(AddressOf TraverseEffectiveFileDetails, New ExecutionDataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
-            gm.LinkTo(gn, New DataflowLinkOptions With {.PropagateCompletion = True})
+            ' in mEffectiveFileAction and as many again waiting in mEffectiveFileBuffer.
+            mEffectiveFileAction = New ActionBlock(Of FolderPipeline.FolderWorkItem)(AddressOf TraverseEffectiveFileDetails, New ExecutionDataflowBlockOptions With {.BoundedCapacity = Environment.ProcessorCount, .MaxDegreeOfParallelism = Environment.ProcessorCount})
+            mEffectiveFileBuffer.LinkTo(mEffectiveFileAction, New DataflowLinkOptions With {.PropagateCompletion = True})
 
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "LinkToEffectiveFileDetails")

@@ -170,9 +170,9 @@ NextFolder:
             objFolderItem.ServerName = ServerName
             objFolderItem.DomainName = DomainName
             objFolderItem.FolderName = FolderName
-            ' SendAsync completes only when go accepts or declines the item, so if go has a
+            ' SendAsync completes only when mPowerSearchBuffer accepts or declines the item, so if mPowerSearchBuffer has a
             ' bounded capacity, this await holds the caller until there is room.
-            Await DataflowBlock.SendAsync(Of FolderPipeline.FolderWorkItem)(go, objFolderItem)
+            Await DataflowBlock.SendAsync(Of FolderPipeline.FolderWorkItem)(mPowerSearchBuffer, objFolderItem)
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "TraversalFoldersForPowerSearchReports")
         End Try

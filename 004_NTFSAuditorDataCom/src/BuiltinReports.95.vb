@@ -9,10 +9,10 @@ Partial Public Class BuiltinReports
     Private Async Function CompleteNestedGroupsTraversal() As Task
         ' The folder block must be marked complete first, or its Completion never finishes and the
         ' await below hangs.
-        gs.Complete()
+        mNestedGroupFolderBuffer.Complete()
         Dim completionTasks(1) As Task
-        completionTasks(0) = gs.Completion
-        completionTasks(1) = gt.Completion
+        completionTasks(0) = mNestedGroupFolderBuffer.Completion
+        completionTasks(1) = mNestedGroupFolderAction.Completion
         ' Awaiting both blocks means this returns only after the result block has finished too.
         Await Task.WhenAll(completionTasks).ConfigureAwait(False)
     End Function
@@ -26,7 +26,7 @@ Partial Public Class BuiltinReports
             folderItem.FolderName = folderName
             ' SendAsync waits for the block to accept the item instead of dropping it when the
             ' block is full.
-            Await gs.SendAsync(folderItem)
+            Await mNestedGroupFolderBuffer.SendAsync(folderItem)
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "TraversalNestedGroupsFolders")
         End Try
