@@ -222,7 +222,7 @@ L300:
                 subfolder1 = New List(Of String)
 
                 For Each subfolder As String In subfolderlist1
-                    ic(subfolder, subfolder1)
+                    AddSubFolders(subfolder, subfolder1)
                 Next
 
                 CopyItems(subfolder1, collectedFolders)
@@ -248,7 +248,7 @@ L300:
                 subfolder1 = New List(Of String)
 
                 For Each subfolder As String In subfolderlist1
-                    ic(subfolder, subfolder1)
+                    AddSubFolders(subfolder, subfolder1)
                 Next
 
                 CopyItems(subfolder1, collectedFolders)

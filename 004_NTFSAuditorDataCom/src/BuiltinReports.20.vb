@@ -188,7 +188,7 @@ Partial Public Class BuiltinReports
                     If Not (enumValue = 2) Then
                         ' The direct test runs before the recursion, so the path stops at the
                         ' first group that directly holds the user.
-                        bln_Result = N6Ncu(searchResult.Path, strUserName, strSAMName)
+                        bln_Result = GroupHasMember(searchResult.Path, strUserName, strSAMName)
                         If Not (strSAMName = "") Then
                             ' The path grows as the chain is walked. For a path "Finance" and
                             ' nested group "Payroll" it becomes "Finance->Payroll". The

@@ -274,7 +274,7 @@ Partial Public Class BuiltinReports
                     blnIfDuplicate = ""
                     GetGroupTypeFromPath(sResultSet.Path, intGrpTyp)
                     If intGrpTyp <> 2 Then
-                        blnLoop = N6Ncu(sResultSet.Path, strMemberName, blnIfDuplicate)
+                        blnLoop = GroupHasMember(sResultSet.Path, strMemberName, blnIfDuplicate)
                         ' The hop is appended before the recursion so that a loop logged deeper
                         ' down shows the full chain.
                         If (blnIfDuplicate <> "") Then strTraversedPath += "->" + blnIfDuplicate

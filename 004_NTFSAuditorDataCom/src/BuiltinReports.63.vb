@@ -70,7 +70,7 @@ Partial Public Class BuiltinReports
             End If
             ' strSingleAccRights is computed once per folder, before the loop, and is passed
             ' unchanged to every row stored below.
-            jo(strPath, strSingleAccRights)
+            GetFolderPermissionText(strPath, strSingleAccRights)
             'Get the access control list
             acl = objFileSecurity.GetAccessRules(True, False, GetType(System.Security.Principal.SecurityIdentifier))
 

@@ -71,7 +71,7 @@ Partial Public Class BuiltinReports
             ' Throws when the folder is missing or unreadable, which skips straight to the log
             ' entry, so no rows are written for that folder.
             aclObjectSecurity = Directory.GetAccessControl(strObjectPath)
-            jo(strObjectPath, strFileSystemType)
+            GetFolderPermissionText(strObjectPath, strFileSystemType)
             ' Rules come back keyed by SecurityIdentifier, and each one is turned into an account
             ' name and type by iw inside the loop.
             acRules = aclObjectSecurity.GetAccessRules(True, True, GetType(Security.Principal.SecurityIdentifier))
@@ -422,7 +422,7 @@ Partial Public Class BuiltinReports
         Try
             strShareName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strShareName = Path.GetFileName(strShareName)
-            jo(strFolderpath, strFileSystemType)
+            GetFolderPermissionText(strFolderpath, strFileSystemType)
             If String.Equals(strShareUNCPath, strFolderpath) Then
                 strSharefoldername = strShareUNCPath
                 strUserWithDomain = GetShareFolderNameFromUNCPath(strFolderpath)

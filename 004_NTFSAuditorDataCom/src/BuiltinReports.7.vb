@@ -76,8 +76,8 @@ Partial Public Class BuiltinReports
                 strShareUNCPath = strSharePath
                 blnEnumLevel = varEnumShareFolderslevel(intIndex)
                 blnSubFolderLevel = varSubFolderlevelList(intIndex)
-                ' PNstQb receives the counters for every share before that share is processed.
-                PNstQb(intTotal, intProcessed, intLastIndex)
+                ' CountShare receives the counters for every share before that share is processed.
+                CountShare(intTotal, intProcessed, intLastIndex)
 
                 ' Either flag turns on subfolder enumeration. lngLevel is never assigned, so
                 ' lngSubLevel becomes 1.
@@ -110,7 +110,7 @@ Partial Public Class BuiltinReports
             Next
 
             ' The completion message is written only when intProcessed equals intTotal + 1 after
-            ' the loop. PNstQb is the only call here that receives these counters.
+            ' the loop. CountShare is the only call here that receives these counters.
             If (intProcessed = intTotal + 1) Then
 
                 If (blnAllPathsValid = True) Then
@@ -141,7 +141,7 @@ Partial Public Class BuiltinReports
         Try
             WriteToLog("Identifying Group/User file permissions for the folder :" & strPath)
 
-            mlYXu()
+            AllowRepaint()
             pPAQm = 0
             Dim accountSid As SecurityIdentifier = New SecurityIdentifier(strGorUname)
 
@@ -153,35 +153,35 @@ Partial Public Class BuiltinReports
 
             Dim inheritedFrom As Object = Nothing
 
-            Dim blnResolveSid As Boolean = KwjSK()
+            Dim blnResolveSid As Boolean = CanContinueScan()
 
             ' GetAccessRules(True, True, ...) returns explicit and inherited rules with identities
             ' as SIDs, so IdentityReference.Value is the SID string.
             For Each accessRule In objSecurity.GetAccessRules(True, True, GetType(SecurityIdentifier))
 
-                ' When KwjSK returns False, no rule is matched and nothing is written.
+                ' When CanContinueScan returns False, no rule is matched and nothing is written.
                 If (blnResolveSid = True) Then
 
-                    Dim objSid As Object = PSgeuID(14, accessRule.IdentityReference.Value, blnDomain) ' Get the SID value for the current ace entry
+                    Dim objSid As Object = GetIdentitySid(14, accessRule.IdentityReference.Value, blnDomain) ' Get the SID value for the current ace entry
 
                     Dim strObjSID As String = objSid ' Bind Account type based on the SID value
 
                     If (strObjSID.Equals(strGorUname)) Then
 
-                        mlYXu()
+                        AllowRepaint()
 
-                        Dim strPermission As String = sua5E(strPath, accessRule) ' Convert the effective permission into a string value
+                        Dim strPermission As String = GetRulePermissionText(strPath, accessRule) ' Convert the effective permission into a string value
 
                         ' Both calls append " *" to the permission text and pass the same values;
                         ' only the server case passes strTable. inheritedFrom is never assigned,
-                        ' so OJLnm always receives Nothing for it.
+                        ' so StoreAccountFilePermission always receives Nothing for it.
                         If (fromServer) Then  'This part of code will be called only while scanning folders from Server.
 
-                            OJLnm(strPath, blnDomain, accessRule.IdentityReference.Value, accessRule.AccessControlType.ToString(), strGorUname, accountSid.Value, BoolToString(0), (strPermission + " *"), BoolToString(IsInheritedFileKT(strPath, accessRule)), objSid, inheritedFrom, strTable, , , lBatchno)
+                            StoreAccountFilePermission(strPath, blnDomain, accessRule.IdentityReference.Value, accessRule.AccessControlType.ToString(), strGorUname, accountSid.Value, BoolToString(0), (strPermission + " *"), BoolToString(IsInheritedFileKT(strPath, accessRule)), objSid, inheritedFrom, strTable, , , lBatchno)
 
                         Else  'This part of code will be called only while scanning folders from Explorer.
 
-                            OJLnm(strPath, blnDomain, accessRule.IdentityReference.Value, accessRule.AccessControlType.ToString(), strGorUname, accountSid.Value, BoolToString(0), (strPermission + " *"), BoolToString(IsInheritedFileKT(strPath, accessRule)), objSid, inheritedFrom, , , , lBatchno)
+                            StoreAccountFilePermission(strPath, blnDomain, accessRule.IdentityReference.Value, accessRule.AccessControlType.ToString(), strGorUname, accountSid.Value, BoolToString(0), (strPermission + " *"), BoolToString(IsInheritedFileKT(strPath, accessRule)), objSid, inheritedFrom, , , , lBatchno)
                         End If
                         ' Only the first matching rule is recorded, even if the account has
                         ' several entries on the file.
@@ -230,7 +230,7 @@ Partial Public Class BuiltinReports
 
                     Dim memberInfo As GroupMemeberInfo
                     For Each memberInfo In mlstPendingGroups
-                        If KwjSK() Then
+                        If CanContinueScan() Then
 
                             ' While mdtMemberCache has no rows, blnCached is never set and stays False, so
                             ' every member is resolved through GetMemberInformation.
@@ -1075,7 +1075,7 @@ Partial Public Class BuiltinReports
                 blnEnumLevel = varEnumShareFolderslevel(intIndex)
                 blnSubFolderLevel = varSubFolderlevelList(intIndex)
 
-                PNstQb(intTotal, intProcessed, intLastIndex)
+                CountShare(intTotal, intProcessed, intLastIndex)
 
                 If (blnSubFolderLevel = False) Then
                 Else
@@ -1105,7 +1105,7 @@ Partial Public Class BuiltinReports
             Next
 
             ' Here the message is produced only when intTotal equals intProcessed, and it goes to
-            ' WmBcPZ together with strSuffix.
+            ' ShowCompletedMessage together with strSuffix.
             If (intTotal = intProcessed) Then
                 If (blnAllPathsValid = True) Then
                     If (strInvalidPaths = "") Then
@@ -1118,7 +1118,7 @@ Partial Public Class BuiltinReports
                 End If
 
                 WriteToLog("Processing  caching file permissions for share folders completed.")
-                WmBcPZ(strCompletedMessage, strSuffix)
+                ShowCompletedMessage(strCompletedMessage, strSuffix)
             End If
 
         Catch ex As Exception
@@ -1135,7 +1135,7 @@ Partial Public Class BuiltinReports
 
             WriteToLog("Identifying Group/User file permissions for the folder :" & strPath)
 
-            mlYXu()
+            AllowRepaint()
 
             pPAQm = 0
 
@@ -1147,32 +1147,32 @@ Partial Public Class BuiltinReports
 
             objSecurity = File.GetAccessControl(strPath)
 
-            Dim blnResolveSid As Boolean = KwjSK()
+            Dim blnResolveSid As Boolean = CanContinueScan()
             Dim inheritedFrom As Object = Nothing
 
             For Each accessRule In objSecurity.GetAccessRules(True, True, GetType(SecurityIdentifier))
 
                 If (blnResolveSid = True) Then
 
-                    Dim objSid As Object = PSgeuID(14, accessRule.IdentityReference.Value, blnDomain) ' Get the SID value for the current ace entry
+                    Dim objSid As Object = GetIdentitySid(14, accessRule.IdentityReference.Value, blnDomain) ' Get the SID value for the current ace entry
 
                     Dim strObjSID As String = objSid ' Bind Account type based on the SID value
 
                     If (strObjSID.Equals(strGorUname)) Then
 
-                        mlYXu()
+                        AllowRepaint()
 
-                        Dim strPermission As String = sua5E(strPath, accessRule) ' Convert the effective permission into a string value
+                        Dim strPermission As String = GetRulePermissionText(strPath, accessRule) ' Convert the effective permission into a string value
 
                         ' As above, only the server case passes strTable, and inheritedFrom is
                         ' always Nothing here.
                         If (fromServer) Then  'This part of code will be called only while scanning folders from Server.
 
-                            OJLnm(strPath, blnDomain, accessRule.IdentityReference.Value, accessRule.AccessControlType.ToString(), strGorUname, accountSid.Value, BoolToString(0), (strPermission + " *"), BoolToString(IsInheritedFileKT(strPath, accessRule)), objSid, inheritedFrom, strTable, , , lBatchno)
+                            StoreAccountFilePermission(strPath, blnDomain, accessRule.IdentityReference.Value, accessRule.AccessControlType.ToString(), strGorUname, accountSid.Value, BoolToString(0), (strPermission + " *"), BoolToString(IsInheritedFileKT(strPath, accessRule)), objSid, inheritedFrom, strTable, , , lBatchno)
 
                         Else  'This part of code will be called only while scanning folders from Explorer.
 
-                            OJLnm(strPath, blnDomain, accessRule.IdentityReference.Value, accessRule.AccessControlType.ToString(), strGorUname, accountSid.Value, BoolToString(0), (strPermission + " *"), BoolToString(IsInheritedFileKT(strPath, accessRule)), objSid, inheritedFrom, , , , lBatchno)
+                            StoreAccountFilePermission(strPath, blnDomain, accessRule.IdentityReference.Value, accessRule.AccessControlType.ToString(), strGorUname, accountSid.Value, BoolToString(0), (strPermission + " *"), BoolToString(IsInheritedFileKT(strPath, accessRule)), objSid, inheritedFrom, , , , lBatchno)
 
                         End If
                         Exit For
@@ -1218,7 +1218,7 @@ Partial Public Class BuiltinReports
 
                     Dim memberInfo As GroupMemeberInfo
                     For Each memberInfo In mlstPendingGroups
-                        If KwjSK() Then
+                        If CanContinueScan() Then
 
                             If (mdtMemberCache.Rows.Count > 0) Then
                                 ' Single quotes are doubled for the DataTable.Select literal, as

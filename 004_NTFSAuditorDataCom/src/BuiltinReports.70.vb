@@ -40,7 +40,7 @@ Partial Public Class BuiltinReports
             ' The share name comes from strShareUNCPath, so it does not change with strFolderPath.
             pstrShareName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             pstrShareName = System.IO.Path.GetFileName(pstrShareName)
-            jo(strFolderPath, strFolderLevel)
+            GetFolderPermissionText(strFolderPath, strFolderLevel)
             ' The share root keeps strShareUNCPath as its object path. A deeper folder uses the parent of what
             ' GetShareFolderNameFromUNCPath returns, with \\ in front.
             If String.Equals(strShareUNCPath, strFolderPath) Then

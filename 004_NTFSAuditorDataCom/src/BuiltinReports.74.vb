@@ -58,7 +58,7 @@ Partial Public Class BuiltinReports
 
 
         Try
-            jo(folderPath, objectType)
+            GetFolderPermissionText(folderPath, objectType)
 
             allowPermissions = String.Empty
             denyPermissions = String.Empty

@@ -81,7 +81,7 @@ Partial Public Class BuiltinReports
                 mblnStopRequested = True
             End If
 
-            jo(folderPath, permissionText)
+            GetFolderPermissionText(folderPath, permissionText)
 
             ' The first True includes explicit rules and the second includes inherited ones.
             ' Asking for SecurityIdentifier returns raw SIDs instead of translated names,

@@ -292,23 +292,23 @@ Partial Public Class BuiltinReports
     End Function
 
     ''' <summary>Lets the window repaint between the per-file steps of the account file scan.</summary>
-    Private Sub mlYXu()
+    Private Sub AllowRepaint()
         Application.DoEvents()
     End Sub
 
     ''' <summary>Whether the account file scan goes on matching rules: not once the report is cancelled.</summary>
-    Private Function KwjSK() As Boolean
+    Private Function CanContinueScan() As Boolean
         Return Not mblnReportProcessingCancelled
     End Function
 
     ''' <summary>The SID string of an access rule's identity (a SID or an account name) in its standard form.</summary>
-    Private Function PSgeuID(ByVal intSidFormat As Integer, ByVal strIdentity As String, ByVal blnDomain As Boolean) As Object
+    Private Function GetIdentitySid(ByVal intSidFormat As Integer, ByVal strIdentity As String, ByVal blnDomain As Boolean) As Object
         If strIdentity.StartsWith("S-", StringComparison.OrdinalIgnoreCase) Then Return New System.Security.Principal.SecurityIdentifier(strIdentity).Value
         Return New System.Security.Principal.NTAccount(strIdentity).Translate(GetType(System.Security.Principal.SecurityIdentifier)).Value
     End Function
 
     ''' <summary>The rights of one access rule on strPath as permission text.</summary>
-    Private Function sua5E(ByVal strPath As String, ByVal objRule As System.Security.AccessControl.FileSystemAccessRule) As String
+    Private Function GetRulePermissionText(ByVal strPath As String, ByVal objRule As System.Security.AccessControl.FileSystemAccessRule) As String
         Return InterpretAccessMask(objRule.FileSystemRights)
     End Function
 
@@ -325,7 +325,7 @@ Partial Public Class BuiltinReports
     ''' Writes the account's permission row for one file found by the account file scan into
     ''' strTable (the report's permission table when none is given).
     ''' </summary>
-    Private Sub OJLnm(ByVal strPath As String, ByVal blnDomain As Boolean, ByVal strIdentity As String, ByVal strAccessType As String, ByVal strAccount As String, ByVal strSid As String, ByVal strOwner As String, ByVal strPermission As String, ByVal strInherited As String, ByVal objSid As Object, ByVal objInheritedFrom As Object, Optional ByVal strTable As String = "", Optional ByVal strMembers As String = "", Optional ByVal strMemberType As String = "", Optional ByVal lBatchno As Long = 0)
+    Private Sub StoreAccountFilePermission(ByVal strPath As String, ByVal blnDomain As Boolean, ByVal strIdentity As String, ByVal strAccessType As String, ByVal strAccount As String, ByVal strSid As String, ByVal strOwner As String, ByVal strPermission As String, ByVal strInherited As String, ByVal objSid As Object, ByVal objInheritedFrom As Object, Optional ByVal strTable As String = "", Optional ByVal strMembers As String = "", Optional ByVal strMemberType As String = "", Optional ByVal lBatchno As Long = 0)
         StoreFolderSecurity(IIf(String.IsNullOrEmpty(strTable), mstrPermissionTable, strTable), AssignedServerName, GetShareFolderNameFromUNCPath(strShareUNCPath), System.IO.Path.GetFileName(strPath), strPath, strAccount, strPermission, strAccessType, strInherited, strMembers, strMemberType, "", "", False)
     End Sub
 
@@ -338,16 +338,16 @@ Partial Public Class BuiltinReports
     End Sub
 
     ''' <summary>Adds the subfolders directly under strFolder to lstSubFolders.</summary>
-    Private Sub ic(ByVal strFolder As String, ByRef lstSubFolders As List(Of String))
+    Private Sub AddSubFolders(ByVal strFolder As String, ByRef lstSubFolders As List(Of String))
         Try
             lstSubFolders.AddRange(System.IO.Directory.GetDirectories(strFolder))
         Catch ex As Exception
-            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "ic")
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "AddSubFolders")
         End Try
     End Sub
 
     ''' <summary>Counts the share about to be processed: intTotal shares in all, intProcessed done so far.</summary>
-    Private Sub PNstQb(ByRef intTotal As Integer, ByRef intProcessed As Integer, ByVal intLastIndex As Integer)
+    Private Sub CountShare(ByRef intTotal As Integer, ByRef intProcessed As Integer, ByVal intLastIndex As Integer)
         intTotal = intLastIndex + 1
         intProcessed += 1
     End Sub
@@ -624,7 +624,7 @@ Partial Public Class BuiltinReports
         mstrStatusText = aMessage
     End Sub
 
-    Private Sub WmBcPZ(ByVal strCompletedMessage As String, ByVal strSuffix As String)
+    Private Sub ShowCompletedMessage(ByVal strCompletedMessage As String, ByVal strSuffix As String)
         WriteToLog(strCompletedMessage, "Messagebox")
     End Sub
 
@@ -632,7 +632,7 @@ Partial Public Class BuiltinReports
     ''' Whether the group at strGroupPath lists strMemberName (its distinguished name or its
     ''' CN) in its member attribute; strGroupName gets the group's sAMAccountName.
     ''' </summary>
-    Private Function N6Ncu(ByVal strGroupPath As String, ByVal strMemberName As String, ByRef strGroupName As String) As Boolean
+    Private Function GroupHasMember(ByVal strGroupPath As String, ByVal strMemberName As String, ByRef strGroupName As String) As Boolean
         Try
             Using objGroup As DirectoryServices.DirectoryEntry = IIf(mblnHasRights, New DirectoryServices.DirectoryEntry(strGroupPath), New DirectoryServices.DirectoryEntry(strGroupPath, mstrDomainUserName, mstrDomainPassword))
                 strGroupName = CStr(objGroup.Properties("sAMAccountName").Value)
@@ -642,7 +642,7 @@ Partial Public Class BuiltinReports
                 Next
             End Using
         Catch ex As Exception
-            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "N6Ncu")
+            WriteToLog(Err.Number, ex.Message, "Built-in Reports", "GroupHasMember")
         End Try
         Return False
     End Function
@@ -1123,7 +1123,7 @@ Partial Public Class BuiltinReports
     End Property
 
     ''' <summary>The access rules of a folder as text, one "account: rights" line each.</summary>
-    Private Sub jo(ByVal strFolderPath As String, ByRef strPermissionText As String)
+    Private Sub GetFolderPermissionText(ByVal strFolderPath As String, ByRef strPermissionText As String)
         Dim sbText As New System.Text.StringBuilder
         For Each objRule As System.Security.AccessControl.FileSystemAccessRule In System.IO.Directory.GetAccessControl(strFolderPath).GetAccessRules(True, True, GetType(System.Security.Principal.NTAccount))
             sbText.Append(objRule.IdentityReference.Value).Append(": ").Append(objRule.AccessControlType.ToString()).Append(" ").Append(InterpretAccessMask(objRule.FileSystemRights)).Append(vbCrLf)
