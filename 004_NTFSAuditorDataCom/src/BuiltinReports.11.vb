@@ -76,8 +76,8 @@ Partial Public Class BuiltinReports
                     If mblnStopRequested = False Then
                         Call ShowDetailedProgressTrack(mstrRootFolder, objFile, "", False, False)
 
-                        ' Audit reports go through ji with the domain name; search reports go
-                        ' through kv, which takes no domain.
+                        ' Audit reports go through GetFileObjectPermission with the domain name; search reports go
+                        ' through GetFileListedAuditPermission, which takes no domain.
                         If IsSearchReport = False Then
                             Call GetFileObjectPermission(StrServerName, objFile, lbhidesamperm, StrDomainName)
                         Else

@@ -73,13 +73,13 @@ Partial Public Class BuiltinReports
             aclObjectSecurity = Directory.GetAccessControl(strObjectPath)
             GetFolderPermissionText(strObjectPath, strFileSystemType)
             ' Rules come back keyed by SecurityIdentifier, and each one is turned into an account
-            ' name and type by iw inside the loop.
+            ' name and type by TranslateAccountSid inside the loop.
             acRules = aclObjectSecurity.GetAccessRules(True, True, GetType(Security.Principal.SecurityIdentifier))
             strShareFolderName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strShareFolderName = Path.GetFileName(strShareFolderName)
             For Each subAcRule In acRules
                 TranslateAccountSid(subAcRule.IdentityReference, strServerName, strAccountName, strObjectType, "")
-                ' Reset for every rule because it is read after km; otherwise a True left over
+                ' Reset for every rule because it is read after InterpretAccessMaskBasicRights; otherwise a True left over
                 ' from the previous rule would change how this rule's rights are formatted.
                 blnNeedToCalculateAcessRights = False
                 'Gets access type 
@@ -222,7 +222,7 @@ Partial Public Class BuiltinReports
         Try
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Arrow
 
-            ' mstrPermissionTable names the table that ni writes to in both the disabled-account and
+            ' mstrPermissionTable names the table that StoreACEDetailsForSecurityVulnerabilities writes to in both the disabled-account and
             ' destructive-access passes.
             mstrVulnerabilityMainTable = strTableName1
             mstrPermissionTable = strTableName2
@@ -275,7 +275,7 @@ Partial Public Class BuiltinReports
         Dim objDeAdvancedSearcher As Object = Nothing
         Dim subSourceDomainName As Object = Nothing
         Try
-            ' mstrRootFolder is the share root for this call. Every il call receives it, and every subfolder
+            ' mstrRootFolder is the share root for this call. Every ShowDetailedProgressTrack call receives it, and every subfolder
             ' is compared against it.
             mstrRootFolder = strObjectPath
 

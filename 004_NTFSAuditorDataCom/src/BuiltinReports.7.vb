@@ -424,8 +424,8 @@ Partial Public Class BuiltinReports
                     WriteToStatusFile(ValidatorInfo, strFolderPath)
                 End If
 
-                ' When phlDmZ is False, the folder gets its own row through iv, and DjqHGZ runs
-                ' only if iv returns True. When phlDmZ is True and blnHideIdenticalPerms is set,
+                ' When AllowOnlyNonsecurityAudit is False, the folder gets its own row through StoreFolderProperties, and GetProcessUserAndGroupFromAceList runs
+                ' only if StoreFolderProperties returns True. When AllowOnlyNonsecurityAudit is True and blnHideIdenticalPerms is set,
                 ' the folder gets no row at all.
                 If Not AllowOnlyNonsecurityAudit(strFolderPath) Then
                     If StoreFolderProperties(MainTable, strServerName, strShareFolderName, strFolderName, strFolderPath, strPermissionInfo, "", "", False) Then
@@ -970,7 +970,7 @@ Partial Public Class BuiltinReports
     End Sub
 
     ''' <summary>
-    ''' Handles one queued file item synchronously through hv. A Nothing item is ignored, and errors
+    ''' Handles one queued file item synchronously through TraversalEffectiveFileAsync. A Nothing item is ignored, and errors
     ''' are only logged.
     ''' </summary>
     Private Function TraverseEffectiveFileDetails(ByVal folderItem As FolderPipeline.FolderWorkItem) As Task
@@ -987,7 +987,7 @@ Partial Public Class BuiltinReports
     End Function
 
     ''' <summary>
-    ''' Reads the folder's access control and passes it to ir. It writes no folder row itself and,
+    ''' Reads the folder's access control and passes it to GetFolderOwner. It writes no folder row itself and,
     ''' having no awaits, completes synchronously.
     ''' </summary>
     Public Async Function TraversalEffectiveFileAsync(ByVal strServerName As String, ByVal strFolderPath As String, ByVal blnHideIdenticalPerms As Boolean, ByVal StrDomainName As String) As Task
@@ -1187,7 +1187,7 @@ Partial Public Class BuiltinReports
     End Function
 
     ''' <summary>
-    ''' Same flow as GetListedMemberInformation, but rows go through jl, whose argument list has no
+    ''' Same flow as GetListedMemberInformation, but rows go through StoreFolderSecurity, whose argument list has no
     ''' empty string before the account type.
     ''' </summary>
     Private Sub GetListedMemberInformationForEffectiveFiles(ByVal strValue As String)

@@ -16,7 +16,7 @@ Partial Public Class BuiltinReports
 
 
     ''' <summary>
-    ''' Reports one folder: writes its main-table row and, when SfZNmZ returns True, its account
+    ''' Reports one folder: writes its main-table row and, when StoreFolderProperties returns True, its account
     ''' rights through RBpCXZ. A failure is logged. With IncludeErrorDetails on, rows carrying the
     ''' error text go to both tables instead.
     ''' </summary>
@@ -77,7 +77,7 @@ Partial Public Class BuiltinReports
                 ValidatorInfo.OpenStream.WriteLine(strFolderPath)
                 WriteToStatusFile(Me.ValidatorInfo, strFolderPath)
             End If
-            ' RBpCXZ runs only when SfZNmZ returns True.
+            ' RBpCXZ runs only when StoreFolderProperties returns True.
             If StoreFolderProperties(Me.MainTable, strServerName, pstrShareName, strServer, strFolderPath, strPath, "", "", False) Then
                 RBpCXZ(pstrShareName, strServer, strFolderPath, strServerName, strPath, strDomainName)
             End If

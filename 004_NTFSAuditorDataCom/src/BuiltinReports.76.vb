@@ -17,7 +17,7 @@ Partial Public Class BuiltinReports
 
         ' Writes one report row per access rule of folderPath. When IncludeMember is set and
         ' the rule names a group, it writes one row per member instead. Any exception ends the
-        ' remaining rules for this folder; rows already passed to ni are not undone.
+        ' remaining rules for this folder; rows already passed to StoreACEDetailsForSecurityVulnerabilities are not undone.
         Dim loginCanceled As Boolean
         Dim loadLocalBinding As Boolean
         Dim isSpecialPermission As Boolean

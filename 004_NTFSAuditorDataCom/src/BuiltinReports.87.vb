@@ -13,7 +13,7 @@ Partial Public Class BuiltinReports
         End If
 
         ' Depth rule: with iLevel 0 and MaxLevel 2, files are read in the root and in folders down
-        ' to depth 2. Folders down to depth 3 still reach il and mr, because the call for them
+        ' to depth 2. Folders down to depth 3 still reach ShowDetailedProgressTrack and mr, because the call for them
         ' returns here at level 3.
         If iLevel > MaxLevel Then
             Exit Function
@@ -123,7 +123,7 @@ NextFolder:
     Private Async Function SearchSubFolderPermissions(ByVal FolderPath As String, ByVal ServerName As String, ByVal DomainName As String, ByVal blnIncludeSubFolders As Boolean, ByVal lngOpID As Long, ByVal lngLevelNumber As Long) As Task
         Try
             mstrRootFolder = FolderPath
-            ' mstrRootFolder is assigned first because every il call during the walk passes it as the root.
+            ' mstrRootFolder is assigned first because every ShowDetailedProgressTrack call during the walk passes it as the root.
             ShowDetailedProgressTrack(mstrRootFolder, mstrRootFolder, "", False, False)
             FYB8gZ(lngOpID, mstrRootFolder, ServerName)
             kj()
