@@ -17,10 +17,10 @@ Partial Public Class BuiltinReports
 
     ''' <summary>
     ''' Reports one folder: writes its main-table row and, when StoreFolderProperties returns True, its account
-    ''' rights through RBpCXZ. A failure is logged. With IncludeErrorDetails on, rows carrying the
+    ''' rights through VulnerabilitiesACEListForEffectiveAccess. A failure is logged. With IncludeErrorDetails on, rows carrying the
     ''' error text go to both tables instead.
     ''' </summary>
-    Private Sub nv(strServerName As String, strFolderPath As String, blnHideIdenticalPermissions As Boolean, ByVal strDomainName As String)
+    Private Sub GetFolderObjectPermissionsForEffectiveAccess(strServerName As String, strFolderPath As String, blnHideIdenticalPermissions As Boolean, ByVal strDomainName As String)
         Dim ksecurity As DirectorySecurity = Nothing
         Dim aclList As AuthorizationRuleCollection = Nothing
         Dim strObjectPath As String = String.Empty
@@ -77,9 +77,9 @@ Partial Public Class BuiltinReports
                 ValidatorInfo.OpenStream.WriteLine(strFolderPath)
                 WriteToStatusFile(Me.ValidatorInfo, strFolderPath)
             End If
-            ' RBpCXZ runs only when StoreFolderProperties returns True.
+            ' VulnerabilitiesACEListForEffectiveAccess runs only when StoreFolderProperties returns True.
             If StoreFolderProperties(Me.MainTable, strServerName, pstrShareName, strServer, strFolderPath, strPath, "", "", False) Then
-                RBpCXZ(pstrShareName, strServer, strFolderPath, strServerName, strPath, strDomainName)
+                VulnerabilitiesACEListForEffectiveAccess(pstrShareName, strServer, strFolderPath, strServerName, strPath, strDomainName)
             End If
         Catch Ex As Exception
             Dim vError As String = String.Empty
@@ -122,9 +122,9 @@ Partial Public Class BuiltinReports
                     ' and True as the last argument. Its result is not checked.
                     StoreFolderProperties(Me.MainTable, strServerName, pstrShareName & " <" & vError & "> ", strServer & " <" & vError & "> ", strFolderPath & " <" & vError & "> ", strPath, "", FileGroup, True)
 
-                    ' Brackets are required because Of is a reserved word in Visual Basic. mstrPermissionTable
+                    ' mstrPermissionTable
                     ' holds strTableName2 from VulnerabilitiesSharesForNestedGroupMembers.
-                    [of](Me.mstrPermissionTable, strServerName, pstrShareName & " <" & vError & "> ", strServer & " <" & vError & "> ", strFolderPath & " <" & vError & "> ", FileGroup, pstrRestrictCount, pstrAccessRight, pstrServerName, strAccount, "", "", "", False, strFolderLevel, "", "")
+                    StoreFolderSecurityForEffectiveInVulnerabilities(Me.mstrPermissionTable, strServerName, pstrShareName & " <" & vError & "> ", strServer & " <" & vError & "> ", strFolderPath & " <" & vError & "> ", FileGroup, pstrRestrictCount, pstrAccessRight, pstrServerName, strAccount, "", "", "", False, strFolderLevel, "", "")
 
                 End If
             End If
@@ -142,9 +142,9 @@ Partial Public Class BuiltinReports
 
     ''' <summary>
     ''' Reads the folder's ACL and groups the rights of each SID by account type. It then adds the
-    ''' accounts listed in mdictExceptionalPermissions that resolve, and passes everything to oe. Errors are only logged.
+    ''' accounts listed in mdictExceptionalPermissions that resolve, and passes everything to StoreNestedGroupMemberVulnerabilities. Errors are only logged.
     ''' </summary>
-    Private Sub RBpCXZ(ByRef strShareName As String, ByRef strServer As String, ByRef strFolderPath As String, ByRef strServerName As String, ByRef strPath As String, strDomainName As String)
+    Private Sub VulnerabilitiesACEListForEffectiveAccess(ByRef strShareName As String, ByRef strServer As String, ByRef strFolderPath As String, ByRef strServerName As String, ByRef strPath As String, strDomainName As String)
         Dim dictGroupPermissions As Dictionary(Of String, String)
         Dim ksecurity As DirectorySecurity = Nothing
         Dim aclList As AuthorizationRuleCollection = Nothing
@@ -483,7 +483,7 @@ Partial Public Class BuiltinReports
                 End If
                 If Not [String].IsNullOrEmpty(strGroupSID) Then
                     ' A SID string that SecurityIdentifier cannot parse throws ArgumentException.
-                    ' The Catch only logs it, so oe is not called and this folder gets nothing
+                    ' The Catch only logs it, so StoreNestedGroupMemberVulnerabilities is not called and this folder gets nothing
                     ' from this method.
                     objGroupSID1 = New System.Security.Principal.SecurityIdentifier(strGroupSID)
                     ' The fourth argument receives the account type here, as in the ACL loop,
@@ -545,7 +545,7 @@ Partial Public Class BuiltinReports
 
             Next
 
-            oe(dictEnumUserSID, strAccountAllow, dictEnumGroupSID, dictGroupPermissions, dictEnumBuiltinSID, strAccountAllowNI, strShareName, strServer, strFolderPath, strServerName, strPath, dictExpandingGroups, strDomainName)
+            StoreNestedGroupMemberVulnerabilities(dictEnumUserSID, strAccountAllow, dictEnumGroupSID, dictGroupPermissions, dictEnumBuiltinSID, strAccountAllowNI, strShareName, strServer, strFolderPath, strServerName, strPath, dictExpandingGroups, strDomainName)
         Catch Ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "VulnerabilitiesACEListForEffectiveAccess")
         Finally
@@ -597,7 +597,7 @@ Partial Public Class BuiltinReports
                     Me.IncludeOnlyon = CType(varEnumIncludeOnlyonList(i), Boolean)
                     Me.Subfolderlevel = CType(varSubFolderlevelList(i), Integer)
 
-                    nw(strServerName, CType(varShareFoldersList(i), String), CType(varEnumShareFolderslevel(i), Boolean), CType(varSubFolderlevelList(i), Long), blnHideIdenticalPermissons, CType(varShareDomainList(i), String))
+                    GetVulnerabilitiesSubFolderForNestedGroupMembers(strServerName, CType(varShareFoldersList(i), String), CType(varEnumShareFolderslevel(i), Boolean), CType(varSubFolderlevelList(i), Long), blnHideIdenticalPermissons, CType(varShareDomainList(i), String))
 
                 Else
                     Exit For
@@ -613,7 +613,7 @@ Partial Public Class BuiltinReports
     ''' Reports one share: finds its domain controller if the domain changed, reports the root, then
     ''' files or subfolders according to the level options.
     ''' </summary>
-    Private Sub nw(strServerName As String, strFolderPath As String, blnFolderLevel As Boolean, lngSubFolderLevel As Long, blnHideIdenticalPermissions As Boolean, strDomainName As String)
+    Private Sub GetVulnerabilitiesSubFolderForNestedGroupMembers(strServerName As String, strFolderPath As String, blnFolderLevel As Boolean, lngSubFolderLevel As Long, blnHideIdenticalPermissions As Boolean, strDomainName As String)
 
         ''''''''''''''''''''''''Declaration of variables''''''''''''''''
 
@@ -661,7 +661,7 @@ Partial Public Class BuiltinReports
             ' not reported twice. The match is ordinal and case-sensitive, so the root under
             ' different casing would be processed again.
             ShowDetailedProgressTrack(mstrRootFolder, mstrRootFolder, String.Empty, False, False)
-            nv(strServerName, mstrRootFolder, blnHideIdenticalPermissions, strDomainName)
+            GetFolderObjectPermissionsForEffectiveAccess(strServerName, mstrRootFolder, blnHideIdenticalPermissions, strDomainName)
 
             If IncludeFile Then
                 ' blnFolderLevel with level 0 and IncludeLeaf off takes only the root level. A
@@ -684,7 +684,7 @@ Partial Public Class BuiltinReports
                         End If
                         ShowDetailedProgressTrack(mstrRootFolder, strFilePath, String.Empty, False, False)
                         If Not String.Equals(strFilePath, mstrRootFolder) Then
-                            nv(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
+                            GetFolderObjectPermissionsForEffectiveAccess(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
                         End If
 
 
@@ -712,7 +712,7 @@ Partial Public Class BuiltinReports
                             End If
                             ShowDetailedProgressTrack(mstrRootFolder, strFilePath, String.Empty, False, False)
                             If Not String.Equals(strFilePath, mstrRootFolder) Then
-                                nv(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
+                                GetFolderObjectPermissionsForEffectiveAccess(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
                             End If
                         Next
 
@@ -731,7 +731,7 @@ Partial Public Class BuiltinReports
                         End If
                         ShowDetailedProgressTrack(mstrRootFolder, strFilePath, String.Empty, False, False)
                         If Not String.Equals(strFilePath, mstrRootFolder) Then
-                            nv(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
+                            GetFolderObjectPermissionsForEffectiveAccess(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
                         End If
 
                     Next
@@ -761,7 +761,7 @@ Partial Public Class BuiltinReports
                         For Each strFilePath As String In lstFilesCollection
                             ShowDetailedProgressTrack(mstrRootFolder, strFilePath, String.Empty, False, False)
                             If Not String.Equals(strFilePath, mstrRootFolder) Then
-                                nv(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
+                                GetFolderObjectPermissionsForEffectiveAccess(strServerName, strFilePath, blnHideIdenticalPermissions, strDomainName)
                             End If
                         Next
 

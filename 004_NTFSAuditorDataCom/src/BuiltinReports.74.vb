@@ -9,9 +9,9 @@ Partial Public Class BuiltinReports
     ''' <summary>
     ''' Builds one report row for a single account SID: resolves its allow and deny rights, adds
     ''' implicit owner and administrator rights, looks up the account status, and stores the row
-    ''' through [Of].
+    ''' through StoreFolderSecurityForEffectiveInVulnerabilities.
     ''' </summary>
-    Private Sub r2rZeZ(ByVal permissions As Dictionary(Of String, String), ByVal domainName As String, ByRef accountSid As String, ByRef shareName As String, ByRef folderName As String, ByRef folderPath As String, ByRef permissionType As String, _
+    Private Sub StoreSpecificEffectivePermissionForUserInVulnerabilities(ByVal permissions As Dictionary(Of String, String), ByVal domainName As String, ByRef accountSid As String, ByRef shareName As String, ByRef folderName As String, ByRef folderPath As String, ByRef permissionType As String, _
         ByRef accounts As Dictionary(Of String, String), ByRef ownerName As String)
         '**********************************************************************************
         'Routine Name	:	StoreSpecificEffectivePermissionForUserInVulnerabilities
@@ -265,9 +265,9 @@ Partial Public Class BuiltinReports
 
                 ' accountStatusText is passed as the optional accountType argument, so it lands in
                 ' the "Account Type" column.
-                [Of](mstrPermissionTable, AssignedServerName, shareName, folderName, folderPath, accountName, "Full control", "", "", permissionType, "", "", "", False, objectType, , accountStatusText)
+                StoreFolderSecurityForEffectiveInVulnerabilities(mstrPermissionTable, AssignedServerName, shareName, folderName, folderPath, accountName, "Full control", "", "", permissionType, "", "", "", False, objectType, , accountStatusText)
             Else
-                [Of](mstrPermissionTable, AssignedServerName, shareName, folderName, folderPath, accountName, permissionText.ToString, "", "", permissionType, "", "", "", False, objectType, , accountStatusText)
+                StoreFolderSecurityForEffectiveInVulnerabilities(mstrPermissionTable, AssignedServerName, shareName, folderName, folderPath, accountName, permissionText.ToString, "", "", permissionType, "", "", "", False, objectType, , accountStatusText)
 
             End If
 
@@ -283,7 +283,7 @@ Partial Public Class BuiltinReports
     End Sub
     'Added for storing effective permission
 
-    Private Function [Of](ByVal tableName As String, ByVal hostName As String, ByVal shareName As String, ByVal folderName As String, ByVal folderPath As String, ByVal accountName As String, ByVal permissions As String, ByVal extraValue1 As String, _
+    Private Function StoreFolderSecurityForEffectiveInVulnerabilities(ByVal tableName As String, ByVal hostName As String, ByVal shareName As String, ByVal folderName As String, ByVal folderPath As String, ByVal accountName As String, ByVal permissions As String, ByVal extraValue1 As String, _
         ByVal extraValue2 As String, ByVal permissionType As String, ByVal members As String, ByVal memberType As String, ByVal subGroupMembers As String, ByVal trimPath As Boolean, ByVal objectType As String, Optional ByVal reservedValue As String = "", Optional ByVal accountType As String = "") As Boolean
         '**********************************************************************************
         'Routine Name	:	StoreFolderSecuirtyForEffectiveInVulnerabilities
@@ -294,7 +294,7 @@ Partial Public Class BuiltinReports
         Dim sqlQuery As String = String.Empty
         Dim storedPath As String = String.Empty
         Try
-            ' Only the MS Access backend writes the row here. Other backends go through oh, which
+            ' Only the MS Access backend writes the row here. Other backends go through WriteEffectivePermissionsSQL, which
             ' receives the untrimmed folderPath.
             If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GetLocationPath(folderPath, storedPath, trimPath)
@@ -345,9 +345,9 @@ Partial Public Class BuiltinReports
 
 
             Else
-                ' oh takes accountType before permissionType, unlike this function's parameter
+                ' WriteEffectivePermissionsSQL takes accountType before permissionType, unlike this function's parameter
                 ' order.
-                isStored = oh(tableName, hostName, shareName, folderName, folderPath, accountName, permissions, extraValue1, extraValue2, accountType, permissionType, members, memberType, subGroupMembers, trimPath, objectType)
+                isStored = WriteEffectivePermissionsSQL(tableName, hostName, shareName, folderName, folderPath, accountName, permissions, extraValue1, extraValue2, accountType, permissionType, members, memberType, subGroupMembers, trimPath, objectType)
 
             End If
         Catch ex As Exception

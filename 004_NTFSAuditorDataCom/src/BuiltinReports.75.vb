@@ -201,10 +201,10 @@ Partial Public Class BuiltinReports
                                 dyMem = colRecord.Members
                                 dyMemType = colRecord.Type
                                 Subgr = colRecord.SubGroup
-                                [Of](mstrPermissionTable, AssignedServerName, ShareFolder, parent, Path, strMemberName, "Full control", "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
+                                StoreFolderSecurityForEffectiveInVulnerabilities(mstrPermissionTable, AssignedServerName, ShareFolder, parent, Path, strMemberName, "Full control", "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
                             Next
                         Else
-                            [Of](mstrPermissionTable, AssignedServerName, ShareFolder, parent, Path, strMemberName, "Full control", "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
+                            StoreFolderSecurityForEffectiveInVulnerabilities(mstrPermissionTable, AssignedServerName, ShareFolder, parent, Path, strMemberName, "Full control", "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
                         End If
                     Else
                         If mlstExpandedMembers.Count > 0 Then
@@ -212,10 +212,10 @@ Partial Public Class BuiltinReports
                                 dyMem = colRecord.Members
                                 dyMemType = colRecord.Type
                                 Subgr = colRecord.SubGroup
-                                [Of](mstrPermissionTable, AssignedServerName, ShareFolder, parent, Path, strMemberName, strGroup.ToString(), "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
+                                StoreFolderSecurityForEffectiveInVulnerabilities(mstrPermissionTable, AssignedServerName, ShareFolder, parent, Path, strMemberName, strGroup.ToString(), "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
                             Next
                         Else
-                            [Of](mstrPermissionTable, AssignedServerName, ShareFolder, parent, Path, strMemberName, strGroup.ToString(), "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
+                            StoreFolderSecurityForEffectiveInVulnerabilities(mstrPermissionTable, AssignedServerName, ShareFolder, parent, Path, strMemberName, strGroup.ToString(), "", "", "Explicitly assigned group", dyMem, dyMemType, Subgr, False, strAllAccountsSType, "", sidMemberType)
                         End If
                     End If
                 End If

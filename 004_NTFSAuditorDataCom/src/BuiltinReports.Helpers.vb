@@ -1431,7 +1431,7 @@ Partial Public Class BuiltinReports
     ''' rights through a group (or Everyone/Authenticated Users) on them, with the effective
     ''' rights that result and the groups they came through.
     ''' </summary>
-    Private Sub oe(ByVal dictUsers As Dictionary(Of String, String), ByVal dictUserPermissions As Dictionary(Of String, String), ByVal dictGroups As Dictionary(Of String, String), ByVal dictGroupPermissions As Dictionary(Of String, String), ByVal dictBuiltins As Dictionary(Of String, String), ByVal dictUserPermissionsNI As Dictionary(Of String, String), ByVal strShareName As String, ByVal strServer As String, ByVal strFolderPath As String, ByVal strServerName As String, ByVal strPath As String, ByVal dictExpandingGroups As Dictionary(Of String, String), ByVal strDomainName As String)
+    Private Sub StoreNestedGroupMemberVulnerabilities(ByVal dictUsers As Dictionary(Of String, String), ByVal dictUserPermissions As Dictionary(Of String, String), ByVal dictGroups As Dictionary(Of String, String), ByVal dictGroupPermissions As Dictionary(Of String, String), ByVal dictBuiltins As Dictionary(Of String, String), ByVal dictUserPermissionsNI As Dictionary(Of String, String), ByVal strShareName As String, ByVal strServer As String, ByVal strFolderPath As String, ByVal strServerName As String, ByVal strPath As String, ByVal dictExpandingGroups As Dictionary(Of String, String), ByVal strDomainName As String)
         For Each strUserSid As String In dictUsers.Keys
             Dim lstVia As New List(Of String)
             For Each strGroupSid As String In dictGroups.Keys.Concat(dictBuiltins.Keys)
@@ -1448,14 +1448,14 @@ Partial Public Class BuiltinReports
             Try
                 TranslateAccountSid(New System.Security.Principal.SecurityIdentifier(strUserSid), strServerName, strAccount, strAccountType)
             Catch ex As Exception
-                WriteToLog(Err.Number, ex.Message, "Built-in Reports", "oe")
+                WriteToLog(Err.Number, ex.Message, "Built-in Reports", "StoreNestedGroupMemberVulnerabilities")
             End Try
             StoreACEDetailsForSecurityVulnerabilities(mstrPermissionTable, strServerName, strShareName, strFolderPath, strPath, strAccount, Replace(strEffective, PERM_SEPERATOR, " " & vbCrLf), String.Empty, String.Empty, strAccountType, ALLOW_ONLY, String.Join(vbCrLf, lstVia), String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, False, String.Empty)
         Next
     End Sub
 
-    ''' <summary>[Of]'s SQL Server write (StoreEffectivePermissionForUserSQL on its own connection).</summary>
-    Private Function oh(ByVal tableName As String, ByVal hostName As String, ByVal shareName As String, ByVal folderName As String, ByVal folderPath As String, ByVal accountName As String, ByVal permissions As String, ByVal extraValue1 As String, ByVal extraValue2 As String, ByVal accountType As String, ByVal permissionType As String, ByVal members As String, ByVal memberType As String, ByVal subGroupMembers As String, ByVal trimPath As Boolean, ByVal objectType As String) As Boolean
+    ''' <summary>StoreFolderSecurityForEffectiveInVulnerabilities's SQL Server write (StoreEffectivePermissionForUserSQL on its own connection).</summary>
+    Private Function WriteEffectivePermissionsSQL(ByVal tableName As String, ByVal hostName As String, ByVal shareName As String, ByVal folderName As String, ByVal folderPath As String, ByVal accountName As String, ByVal permissions As String, ByVal extraValue1 As String, ByVal extraValue2 As String, ByVal accountType As String, ByVal permissionType As String, ByVal members As String, ByVal memberType As String, ByVal subGroupMembers As String, ByVal trimPath As Boolean, ByVal objectType As String) As Boolean
         Return StoreEffectivePermissionForUserSQL(tableName, hostName, shareName, folderName, folderPath, accountName, permissions, extraValue1, extraValue2, accountType, permissionType, members, memberType, subGroupMembers, trimPath)
     End Function
 
