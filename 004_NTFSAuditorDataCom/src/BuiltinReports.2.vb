@@ -24,7 +24,7 @@ Partial Public Class BuiltinReports
     ''' Declared as Object, so DACParse is bound at run time; a missing or mismatched member fails
     ''' only when it is called.
     ''' </summary>
-    Private objDACParser As Object = New o7z1s
+    Private objDACParser As Object = New SddlParser
 
 #Region "DAC Policies and Rules"
 

@@ -4,18 +4,18 @@ Imports System.Security.Principal
 Partial Public Class BuiltinReports
 #Region "My Code"
 #Region "Classes"
-    Partial Friend Class o7z1s
+    Partial Friend Class SddlParser
 
         ''' <summary>
         ''' Folder that CurrentPath joins with the log file name.
         ''' </summary>
-        Dim IS7bJ As String
-        Private Shared FgsTJZ As Dictionary(Of String, String)
-        Private Shared BNDFg As Dictionary(Of String, String)
-        Private Shared hUDSoZ As Dictionary(Of String, String)
-        Private Shared pd As Dictionary(Of String, String)
-        Private Shared ukKTV As List(Of String)
-        Private Shared pe As Dictionary(Of String, String)
+        Dim mstrLogFolder As String
+        Private Shared AceTypeNames As Dictionary(Of String, String)
+        Private Shared AceFlagNames As Dictionary(Of String, String)
+        Private Shared AceRightNames As Dictionary(Of String, String)
+        Private Shared AccessMaskNames As Dictionary(Of String, String)
+        Private Shared AccessMaskOrder As List(Of String)
+        Private Shared TrusteeNames As Dictionary(Of String, String)
 
         ''' <summary>
         ''' Codes repeat between tables with different meanings (AU is both a type and a trustee, FA
@@ -23,129 +23,129 @@ Partial Public Class BuiltinReports
         ''' Dictionary.Add throws on a repeated key, so this must run only once.
         ''' </summary>
         Private Shared Sub LoadMappings()
-            FgsTJZ.Add("A", "Access Allowed")
-            FgsTJZ.Add("D", "Access Denied")
-            FgsTJZ.Add("OA", "Object Access Allowed")
-            FgsTJZ.Add("OD", "Object Access Denied")
-            FgsTJZ.Add("AU", "System Audit")
-            FgsTJZ.Add("AL", "System Alarm")
-            FgsTJZ.Add("OU", "Object System Audit")
-            FgsTJZ.Add("OL", "Object System Alarm")
-            FgsTJZ.Add("SP", "Central Policy ID")
-            FgsTJZ.Add("XA", "Access Allowed Callback")
-            FgsTJZ.Add("XD", "Access Denied Callback")
-            FgsTJZ.Add("XU", "Access Allowed Object Callback")
-            FgsTJZ.Add("ZA", "Audit Callback")
-            BNDFg.Add("CI", "Container Inherit")
-            BNDFg.Add("OI", "Object Inherit")
-            BNDFg.Add("NP", "No Propogate")
-            BNDFg.Add("IO", "Inheritance Only")
-            BNDFg.Add("ID", "Inherited")
-            BNDFg.Add("SA", "Successful Access Audit")
-            BNDFg.Add("FA", "Failed Access Audit")
+            AceTypeNames.Add("A", "Access Allowed")
+            AceTypeNames.Add("D", "Access Denied")
+            AceTypeNames.Add("OA", "Object Access Allowed")
+            AceTypeNames.Add("OD", "Object Access Denied")
+            AceTypeNames.Add("AU", "System Audit")
+            AceTypeNames.Add("AL", "System Alarm")
+            AceTypeNames.Add("OU", "Object System Audit")
+            AceTypeNames.Add("OL", "Object System Alarm")
+            AceTypeNames.Add("SP", "Central Policy ID")
+            AceTypeNames.Add("XA", "Access Allowed Callback")
+            AceTypeNames.Add("XD", "Access Denied Callback")
+            AceTypeNames.Add("XU", "Access Allowed Object Callback")
+            AceTypeNames.Add("ZA", "Audit Callback")
+            AceFlagNames.Add("CI", "Container Inherit")
+            AceFlagNames.Add("OI", "Object Inherit")
+            AceFlagNames.Add("NP", "No Propogate")
+            AceFlagNames.Add("IO", "Inheritance Only")
+            AceFlagNames.Add("ID", "Inherited")
+            AceFlagNames.Add("SA", "Successful Access Audit")
+            AceFlagNames.Add("FA", "Failed Access Audit")
             ' Order matters here. The composite masks (Full Control, Modify, ReadAndExecute, Read,
             ' Write) come before the single bits, because checkselectedRightsexist only drops a
             ' right when a composite that covers it is already in the list. Each string here must
-            ' also be a key in pd.
-            ukKTV.Add("1F01FF")
-            ukKTV.Add("301BF")
-            ukKTV.Add("200A9")
-            ukKTV.Add("20089")
-            ukKTV.Add("116")
-            ukKTV.Add("1")
-            ukKTV.Add("80")
-            ukKTV.Add("8")
-            ukKTV.Add("20")
-            ukKTV.Add("2")
-            ukKTV.Add("4")
-            ukKTV.Add("100")
-            ukKTV.Add("10")
-            ukKTV.Add("40")
-            ukKTV.Add("10000")
-            ukKTV.Add("20000")
-            ukKTV.Add("40000")
-            ukKTV.Add("80000")
-            pd.Add("1F01FF", "Full Control")
-            pd.Add("301BF", "Modify")
-            pd.Add("200A9", "ReadAndExecute")
-            pd.Add("20089", READ)
-            pd.Add("116", WRITE)
-            pd.Add("1", "List Folder / Read Data")
-            pd.Add("80", "Read Attributes")
-            pd.Add("8", "Read Extended Attributes")
-            pd.Add("20", "Traverse Folder / Execute File")
-            pd.Add("2", "Create Files / Write Data")
-            pd.Add("4", "Create Folders / Append Data")
-            pd.Add("100", "Write Attributes")
-            pd.Add("10", "Write Extended Attributes")
-            pd.Add("40", "Delete Subfolders and Files")
-            pd.Add("10000", "Delete")
-            pd.Add("20000", "Read Permissions")
-            pd.Add("40000", "Change Permissions")
-            pd.Add("80000", "Take Ownership")
-            hUDSoZ.Add("GA", "Generic All (Full Control)")
-            hUDSoZ.Add("GR", "Generic Read (Read)")
-            hUDSoZ.Add("GW", "Generic Write (Write)")
-            hUDSoZ.Add("GX", "Generic Execute (Read and Execute)")
-            hUDSoZ.Add("RC", "Read Permissions")
-            hUDSoZ.Add("SD", "Delete")
-            hUDSoZ.Add("WD", "Modify Permissions")
-            hUDSoZ.Add("WO", "Modify Owner")
-            hUDSoZ.Add("RP", "Read All Properties")
-            hUDSoZ.Add("WP", "Write All Properties")
-            hUDSoZ.Add("CC", "Create All Child Objects")
-            hUDSoZ.Add("DC", "Delete All Child Objects")
-            hUDSoZ.Add("LC", "List Contents")
-            hUDSoZ.Add("SW", "All Validated Writes")
-            hUDSoZ.Add("LO", "List Object")
-            hUDSoZ.Add("DT", "Delete Subtree")
-            hUDSoZ.Add("CR", "All Extended Rights")
-            hUDSoZ.Add("FA", "File All Access (Full Control)")
-            hUDSoZ.Add("FR", "File Generic Read (Read)")
-            hUDSoZ.Add("FW", "File Generic Write (Write)")
-            hUDSoZ.Add("FX", "File Generic Execute (Read and Execute)")
-            hUDSoZ.Add("KA", "Key All Access")
-            hUDSoZ.Add("KR", "Key Read")
-            hUDSoZ.Add("KW", "Key Write")
-            hUDSoZ.Add("KX", "Key Execute")
-            pe.Add("AO", "Account Operators")
-            pe.Add("RU", "Alias to allow previous Windows 2000")
-            pe.Add("AN", "Anonymous Logon")
-            pe.Add("AU", "Authenticated Users")
-            pe.Add("BA", "Built-in Administrators")
-            pe.Add("BG", "Built in Guests")
-            pe.Add("BO", "Backup Operators")
-            pe.Add("BU", "Built-in Users")
-            pe.Add("CA", "Certificate Server Administrators")
-            pe.Add("CG", "Creator Group")
-            pe.Add("CO", "Creator Owner")
-            pe.Add("DA", "Domain Administrators")
-            pe.Add("DC", "Domain Computers")
-            pe.Add("DD", "Domain Controllers")
-            pe.Add("DG", "Domain Guests")
-            pe.Add("DU", "Domain Users")
-            pe.Add("EA", "Enterprise Administrators")
-            pe.Add("ED", "Enterprise Domain Controllers")
-            pe.Add("WD", "Everyone")
-            pe.Add("PA", "Group Policy Administrators")
-            pe.Add("IU", "Interactively logged-on user")
-            pe.Add("LA", "Local Administrator")
-            pe.Add("LG", "Local Guest")
-            pe.Add("LS", "Local Service Account")
-            pe.Add("SY", "Local System")
-            pe.Add("NU", "Network Logon User")
-            pe.Add("NO", "Network Configuration Operators")
-            pe.Add("NS", "Network Service Account")
-            pe.Add("PO", "Printer Operators")
-            pe.Add("PS", "Self")
-            pe.Add("PU", "Power Users")
-            pe.Add("RS", "RAS Servers group")
-            pe.Add("RD", "Terminal Server Users")
-            pe.Add("RE", "Replicator")
-            pe.Add("RC", "Restricted Code")
-            pe.Add("SA", "Schema Administrators")
-            pe.Add("SO", "Server Operators")
-            pe.Add("SU", "Service Logon User")
+            ' also be a key in AccessMaskNames.
+            AccessMaskOrder.Add("1F01FF")
+            AccessMaskOrder.Add("301BF")
+            AccessMaskOrder.Add("200A9")
+            AccessMaskOrder.Add("20089")
+            AccessMaskOrder.Add("116")
+            AccessMaskOrder.Add("1")
+            AccessMaskOrder.Add("80")
+            AccessMaskOrder.Add("8")
+            AccessMaskOrder.Add("20")
+            AccessMaskOrder.Add("2")
+            AccessMaskOrder.Add("4")
+            AccessMaskOrder.Add("100")
+            AccessMaskOrder.Add("10")
+            AccessMaskOrder.Add("40")
+            AccessMaskOrder.Add("10000")
+            AccessMaskOrder.Add("20000")
+            AccessMaskOrder.Add("40000")
+            AccessMaskOrder.Add("80000")
+            AccessMaskNames.Add("1F01FF", "Full Control")
+            AccessMaskNames.Add("301BF", "Modify")
+            AccessMaskNames.Add("200A9", "ReadAndExecute")
+            AccessMaskNames.Add("20089", READ)
+            AccessMaskNames.Add("116", WRITE)
+            AccessMaskNames.Add("1", "List Folder / Read Data")
+            AccessMaskNames.Add("80", "Read Attributes")
+            AccessMaskNames.Add("8", "Read Extended Attributes")
+            AccessMaskNames.Add("20", "Traverse Folder / Execute File")
+            AccessMaskNames.Add("2", "Create Files / Write Data")
+            AccessMaskNames.Add("4", "Create Folders / Append Data")
+            AccessMaskNames.Add("100", "Write Attributes")
+            AccessMaskNames.Add("10", "Write Extended Attributes")
+            AccessMaskNames.Add("40", "Delete Subfolders and Files")
+            AccessMaskNames.Add("10000", "Delete")
+            AccessMaskNames.Add("20000", "Read Permissions")
+            AccessMaskNames.Add("40000", "Change Permissions")
+            AccessMaskNames.Add("80000", "Take Ownership")
+            AceRightNames.Add("GA", "Generic All (Full Control)")
+            AceRightNames.Add("GR", "Generic Read (Read)")
+            AceRightNames.Add("GW", "Generic Write (Write)")
+            AceRightNames.Add("GX", "Generic Execute (Read and Execute)")
+            AceRightNames.Add("RC", "Read Permissions")
+            AceRightNames.Add("SD", "Delete")
+            AceRightNames.Add("WD", "Modify Permissions")
+            AceRightNames.Add("WO", "Modify Owner")
+            AceRightNames.Add("RP", "Read All Properties")
+            AceRightNames.Add("WP", "Write All Properties")
+            AceRightNames.Add("CC", "Create All Child Objects")
+            AceRightNames.Add("DC", "Delete All Child Objects")
+            AceRightNames.Add("LC", "List Contents")
+            AceRightNames.Add("SW", "All Validated Writes")
+            AceRightNames.Add("LO", "List Object")
+            AceRightNames.Add("DT", "Delete Subtree")
+            AceRightNames.Add("CR", "All Extended Rights")
+            AceRightNames.Add("FA", "File All Access (Full Control)")
+            AceRightNames.Add("FR", "File Generic Read (Read)")
+            AceRightNames.Add("FW", "File Generic Write (Write)")
+            AceRightNames.Add("FX", "File Generic Execute (Read and Execute)")
+            AceRightNames.Add("KA", "Key All Access")
+            AceRightNames.Add("KR", "Key Read")
+            AceRightNames.Add("KW", "Key Write")
+            AceRightNames.Add("KX", "Key Execute")
+            TrusteeNames.Add("AO", "Account Operators")
+            TrusteeNames.Add("RU", "Alias to allow previous Windows 2000")
+            TrusteeNames.Add("AN", "Anonymous Logon")
+            TrusteeNames.Add("AU", "Authenticated Users")
+            TrusteeNames.Add("BA", "Built-in Administrators")
+            TrusteeNames.Add("BG", "Built in Guests")
+            TrusteeNames.Add("BO", "Backup Operators")
+            TrusteeNames.Add("BU", "Built-in Users")
+            TrusteeNames.Add("CA", "Certificate Server Administrators")
+            TrusteeNames.Add("CG", "Creator Group")
+            TrusteeNames.Add("CO", "Creator Owner")
+            TrusteeNames.Add("DA", "Domain Administrators")
+            TrusteeNames.Add("DC", "Domain Computers")
+            TrusteeNames.Add("DD", "Domain Controllers")
+            TrusteeNames.Add("DG", "Domain Guests")
+            TrusteeNames.Add("DU", "Domain Users")
+            TrusteeNames.Add("EA", "Enterprise Administrators")
+            TrusteeNames.Add("ED", "Enterprise Domain Controllers")
+            TrusteeNames.Add("WD", "Everyone")
+            TrusteeNames.Add("PA", "Group Policy Administrators")
+            TrusteeNames.Add("IU", "Interactively logged-on user")
+            TrusteeNames.Add("LA", "Local Administrator")
+            TrusteeNames.Add("LG", "Local Guest")
+            TrusteeNames.Add("LS", "Local Service Account")
+            TrusteeNames.Add("SY", "Local System")
+            TrusteeNames.Add("NU", "Network Logon User")
+            TrusteeNames.Add("NO", "Network Configuration Operators")
+            TrusteeNames.Add("NS", "Network Service Account")
+            TrusteeNames.Add("PO", "Printer Operators")
+            TrusteeNames.Add("PS", "Self")
+            TrusteeNames.Add("PU", "Power Users")
+            TrusteeNames.Add("RS", "RAS Servers group")
+            TrusteeNames.Add("RD", "Terminal Server Users")
+            TrusteeNames.Add("RE", "Replicator")
+            TrusteeNames.Add("RC", "Restricted Code")
+            TrusteeNames.Add("SA", "Schema Administrators")
+            TrusteeNames.Add("SO", "Server Operators")
+            TrusteeNames.Add("SU", "Service Logon User")
         End Sub
 
         ''' <summary>
@@ -261,14 +261,14 @@ Partial Public Class BuiltinReports
 
                     'ACE Type
 
-                    If (FgsTJZ.ContainsKey(parts(0))) Then
-                        outputString = outputString & Seperator2 & "Type: " & FgsTJZ.Item(parts(0)) & Seperator
+                    If (AceTypeNames.ContainsKey(parts(0))) Then
+                        outputString = outputString & Seperator2 & "Type: " & AceTypeNames.Item(parts(0)) & Seperator
                     End If
 
                     ' The whole flags field is used as the key, so only a field holding exactly
                     ' one of the listed codes gets an Inheritance line.
-                    If (BNDFg.ContainsKey(parts(1))) Then
-                        outputString = outputString & Seperator2 & "Inheritance: " & BNDFg.Item(parts(1)) & Seperator
+                    If (AceFlagNames.ContainsKey(parts(1))) Then
+                        outputString = outputString & Seperator2 & "Inheritance: " & AceFlagNames.Item(parts(1)) & Seperator
                     End If
 
                     ' A two-character field is a single string right such as FA, so the Step 2
@@ -277,11 +277,11 @@ Partial Public Class BuiltinReports
                         For j = 0 To parts(2).Length() - 1 Step 2
 
                             val = parts(2).Substring(j, 2)
-                            If (hUDSoZ.ContainsKey(val)) Then
+                            If (AceRightNames.ContainsKey(val)) Then
                                 If j = 0 Then
-                                    outputString = outputString & Seperator2 & "Permissions: " & hUDSoZ.Item(val)
+                                    outputString = outputString & Seperator2 & "Permissions: " & AceRightNames.Item(val)
                                 Else
-                                    outputString = outputString & "|" & hUDSoZ.Item(val)
+                                    outputString = outputString & "|" & AceRightNames.Item(val)
                                 End If
 
                             End If
@@ -297,7 +297,7 @@ Partial Public Class BuiltinReports
                         ' throw out of this method.
                         Dim permissionno As Integer = Convert.ToInt32(fileRight1, 16)
                         Dim finalright As String = ""
-                        For Each ruleval As String In ukKTV
+                        For Each ruleval As String In AccessMaskOrder
                             Dim rule As Integer = Convert.ToInt32(ruleval, 16)
                             ' A right matches only when all of its bits are set in the mask. For
                             ' example, 0x1301BF contains 0x301BF, so "Modify" is added first.
@@ -305,13 +305,13 @@ Partial Public Class BuiltinReports
                             ' Read Permissions also match, but they are dropped because Modify
                             ' covers them, which leaves just "Modify".
                             If ((permissionno And rule) = rule) Then
-                                If pd.ContainsKey(ruleval) Then
+                                If AccessMaskNames.ContainsKey(ruleval) Then
                                     If rightslist.Count <> 0 Then
-                                        If checkselectedRightsexist(pd.Item(ruleval), rightslist) Then
-                                            rightslist.Add(pd.Item(ruleval))
+                                        If checkselectedRightsexist(AccessMaskNames.Item(ruleval), rightslist) Then
+                                            rightslist.Add(AccessMaskNames.Item(ruleval))
                                         End If
                                     Else
-                                        rightslist.Add(pd.Item(ruleval))
+                                        rightslist.Add(AccessMaskNames.Item(ruleval))
                                     End If
 
                                 End If
@@ -333,8 +333,8 @@ Partial Public Class BuiltinReports
                     outputString = outputString & Seperator
 
                     'trsutee
-                    If (pe.ContainsKey(parts(5))) Then
-                        outputString = outputString & Seperator2 & "Trustee: " & pe.Item(parts(5)) & Seperator
+                    If (TrusteeNames.ContainsKey(parts(5))) Then
+                        outputString = outputString & Seperator2 & "Trustee: " & TrusteeNames.Item(parts(5)) & Seperator
                     Else
                         Try
                             Dim sid As New SecurityIdentifier(parts(5))
@@ -360,7 +360,7 @@ Partial Public Class BuiltinReports
 
 
             Dim temp As String = ""
-            If FgsTJZ Is Nothing Then LoadMappings()
+            If AceTypeNames Is Nothing Then LoadMappings()
             Dim i As Integer
             i = False
 
@@ -397,7 +397,7 @@ Partial Public Class BuiltinReports
         Function DACParse(SDDL As String) As List(Of String)
             Dim mylist As New List(Of String)
             Dim str As String = String.Empty
-            If FgsTJZ Is Nothing Then LoadMappings()
+            If AceTypeNames Is Nothing Then LoadMappings()
 
             Dim currentAclIndex As Integer = 0
             Dim nextindex As Integer = 0
@@ -500,9 +500,9 @@ ErrorHandler:
 
         Function CurrentPath(ByRef strFileName As String) As String
 
-            ' Adds a backslash only when IS7bJ lacks one, so "C:\Logs" and "C:\Logs\" both give
+            ' Adds a backslash only when mstrLogFolder lacks one, so "C:\Logs" and "C:\Logs\" both give
             ' "C:\Logs\" followed by the file name.
-            CurrentPath = IS7bJ & IIf(Right(IS7bJ, 1) <> "\", "\", "") & strFileName
+            CurrentPath = mstrLogFolder & IIf(Right(mstrLogFolder, 1) <> "\", "\", "") & strFileName
         End Function
 
         Function docustomparse(subSDDL As String) As String
@@ -528,23 +528,23 @@ ErrorHandler:
                             ' ACEs are separated by "&&" and each field ends with "#", which is
                             ' the layout callers of DACParse receive.
                             If Not String.IsNullOrEmpty(outputString) Then outputString = outputString & "&&"
-                            If (FgsTJZ.ContainsKey(parts(0))) Then
-                                outputString = outputString & "Type: " & FgsTJZ.Item(parts(0)) & "#"
+                            If (AceTypeNames.ContainsKey(parts(0))) Then
+                                outputString = outputString & "Type: " & AceTypeNames.Item(parts(0)) & "#"
                             End If
 
-                            If (BNDFg.ContainsKey(parts(1))) Then
-                                outputString = outputString & "Inheritance: " & BNDFg.Item(parts(1)) & "#"
+                            If (AceFlagNames.ContainsKey(parts(1))) Then
+                                outputString = outputString & "Inheritance: " & AceFlagNames.Item(parts(1)) & "#"
                             End If
                             If (parts(2).Length() = 2) Then
                                 rightslist.Clear()
                                 For j = 0 To parts(2).Length() - 1 Step 2
 
                                     val = parts(2).Substring(j, 2)
-                                    If (hUDSoZ.ContainsKey(val)) Then
+                                    If (AceRightNames.ContainsKey(val)) Then
                                         If j = 0 Then
-                                            outputString = outputString & "Permissions: " & hUDSoZ.Item(val)
+                                            outputString = outputString & "Permissions: " & AceRightNames.Item(val)
                                         Else
-                                            outputString = outputString & "|" & hUDSoZ.Item(val)
+                                            outputString = outputString & "|" & AceRightNames.Item(val)
                                         End If
 
                                     End If
@@ -555,16 +555,16 @@ ErrorHandler:
                                 Dim fileRight1 As String = parts(2).Substring(0, parts(2).Length())
                                 Dim permissionno As Integer = Convert.ToInt32(fileRight1, 16)
                                 Dim finalright As String = ""
-                                For Each ruleval As String In ukKTV
+                                For Each ruleval As String In AccessMaskOrder
                                     Dim rule As Integer = Convert.ToInt32(ruleval, 16)
                                     If ((permissionno And rule) = rule) Then
-                                        If pd.ContainsKey(ruleval) Then
+                                        If AccessMaskNames.ContainsKey(ruleval) Then
                                             If rightslist.Count <> 0 Then
-                                                If checkselectedRightsexist(pd.Item(ruleval), rightslist) Then
-                                                    rightslist.Add(pd.Item(ruleval))
+                                                If checkselectedRightsexist(AccessMaskNames.Item(ruleval), rightslist) Then
+                                                    rightslist.Add(AccessMaskNames.Item(ruleval))
                                                 End If
                                             Else
-                                                rightslist.Add(pd.Item(ruleval))
+                                                rightslist.Add(AccessMaskNames.Item(ruleval))
                                             End If
 
                                         End If
@@ -583,8 +583,8 @@ ErrorHandler:
                             End If
 
                             'trsutee
-                            If (pe.ContainsKey(parts(5))) Then
-                                outputString = outputString & "Trustee:" & pe.Item(parts(5)) & "#"
+                            If (TrusteeNames.ContainsKey(parts(5))) Then
+                                outputString = outputString & "Trustee:" & TrusteeNames.Item(parts(5)) & "#"
                             Else
                                 Try
                                     Dim sid As New SecurityIdentifier(parts(5))
