@@ -442,8 +442,8 @@ Public Class AuditorJobsTests
               End Sub)
 
         Assert.True(blnFolderStepShown)
-        ' With no domain rights here, a run may ask for an account to connect as (j, canceled).
-        Assert.Equal(New String() {"Select atleast one shared Folder"}, mMessages.Where(Function(strMessage) strMessage <> "j").ToArray())
+        ' With no domain rights here, a run may ask for an account to connect as (frmConnectAs, canceled).
+        Assert.Equal(New String() {"Select atleast one shared Folder"}, mMessages.Where(Function(strMessage) strMessage <> "frmConnectAs").ToArray())
         Assert.Equal(arrFolders, CType(frmReport.BRSelectionInfoObject.SharedFolderList, Object()).Cast(Of String)().ToArray())
         Assert.Equal("Status: Success", CStr(Field(frmReport, "StatusLabel").Text))
         Dim strLog As String = File.ReadAllText(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"))

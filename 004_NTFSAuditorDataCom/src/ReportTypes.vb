@@ -267,7 +267,7 @@ End Module
 ''' Asks for the account to connect to a domain with. On OK the name and password go into the
 ''' ConnectAsInfo (ConnectAsInfoObject) and LoginCanceled is False; on Cancel LoginCanceled is True.
 ''' </summary>
-Friend Class j
+Friend Class frmConnectAs
     Inherits Form
 
     Public Property ConnectAsInfoObject As Object
@@ -290,7 +290,7 @@ Friend Class j
                                          New Label With {.Text = "Password:", .Location = New Drawing.Point(12, 73), .AutoSize = True}, txtPassword, cmdOK, cmdCancel})
     End Sub
 
-    Private Sub j_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
+    Private Sub frmConnectAs_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
         If ConnectAsInfoObject Is Nothing Then Exit Sub
         lblDomain.Text = "Domain: " & ConnectAsInfoObject.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyDomainName)
         txtUserName.Text = ConnectAsInfoObject.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyUserName) & ""

@@ -1242,7 +1242,7 @@ ErrHandle:
                         ' account and authentication info, if canceled, do nothing
                         ' ---------------------------------------------------
 
-                        Dim frmcredentials As New j
+                        Dim frmcredentials As New frmConnectAs
                         frmcredentials.ConnectAsInfoObject = CType(objConnectAs, Object)
                         frmcredentials.ShowDialog()
 
@@ -1384,7 +1384,7 @@ ErrHandle:
                                         ' account and authentication info, if canceled, do nothing
                                         ' ---------------------------------------------------
 
-                                        Dim frmcredentials As New j
+                                        Dim frmcredentials As New frmConnectAs
                                         frmcredentials.ConnectAsInfoObject = CType(objConnectAs, Object)
                                         ' ShowDialog blocks until the form closes. The form
                                         ' reports its outcome only through the ConnectAsInfo
@@ -1656,7 +1656,7 @@ ErrorHandler:
                                     ' account and authentication info, if canceled, do nothing
                                     ' ---------------------------------------------------
 
-                                    Dim frmcredentials As New j
+                                    Dim frmcredentials As New frmConnectAs
                                     frmcredentials.ConnectAsInfoObject = CType(objConnectAs, Object)
                                     ' The dialog is owned by currentowner when one is given.
                                     ' Passing Nothing behaves like ShowDialog with no argument.
