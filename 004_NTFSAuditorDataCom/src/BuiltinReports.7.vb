@@ -409,7 +409,7 @@ Partial Public Class BuiltinReports
                 ' The returned list is discarded. Listing the folder makes an over-long or
                 ' unreadable path throw here, so the catch below logs it and no row is written for
                 ' this folder.
-                If IncludeErrorDetails Then     ' this code fix the issue that 19773 - Path too long error occurs from Built-in Reports
+                If IncludeErrorDetails Then     ' Path too long error occurs from Built-in Reports
                     Dim subFolders As String() = Directory.GetDirectories(strFolderPath)
                 End If
 
@@ -532,7 +532,7 @@ Partial Public Class BuiltinReports
                     strFolderName = Path.GetFileName(strFolderName)
                 End If
 
-                If IncludeErrorDetails Then     ' this code fix the issue that 19773 - Path too long error occurs from Built-in Reports
+                If IncludeErrorDetails Then     ' Path too long error occurs from Built-in Reports
                     Dim subFolders As String() = Directory.GetDirectories(strFolderPath)
                 End If
 
@@ -659,7 +659,7 @@ Partial Public Class BuiltinReports
 
             folderInfo = New DirectoryInfo(targetDirectory)
 
-            'this code has fixed the issue 2861 -This code added since coming sub folder depth level is not working correctly.
+            'This code added since coming sub folder depth level is not working correctly.
             Dim intSubLevel As Integer = 1
             Dim intLevelValue As Integer = 0
             If (lsubfolderlevel = 0) Then
@@ -741,7 +741,7 @@ Partial Public Class BuiltinReports
 
             folderInfo = New DirectoryInfo(targetDirectory)
 
-            'this code has fixed the issue 2861 -This code added since coming sub folder depth level is not working correctly.
+            'This code added since coming sub folder depth level is not working correctly.
             Dim intSubLevel As Integer = 1
             Dim intLevelValue As Integer = 0
             If (lsubfolderlevel = 0) Then
@@ -815,7 +815,7 @@ Partial Public Class BuiltinReports
 
             folderInfo = New DirectoryInfo(targetDirectory)
 
-            'this code has fixed the issue 2861 -This code added since coming sub folder depth level is not working correctly.
+            'This code added since coming sub folder depth level is not working correctly.
             Dim intSubLevel As Integer = 1
             Dim intLevelValue As Integer = 0
             If (lsubfolderlevel = 0) Then
@@ -885,7 +885,7 @@ Partial Public Class BuiltinReports
 
             folderInfo = New DirectoryInfo(targetDirectory)
 
-            'this code has fixed the issue 2861 -This code added since coming sub folder depth level is not working correctly.
+            'This code added since coming sub folder depth level is not working correctly.
             Dim intSubLevel As Integer = 1
             Dim intLevelValue As Integer = 0
             If (lsubfolderlevel = 0) Then
