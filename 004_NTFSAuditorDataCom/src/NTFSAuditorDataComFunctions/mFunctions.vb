@@ -1243,7 +1243,7 @@ ErrHandle:
                         ' ---------------------------------------------------
 
                         Dim frmcredentials As New frmConnectAs
-                        frmcredentials.ConnectAsInfoObject = CType(objConnectAs, Object)
+                        frmcredentials.ConnectAsInfoObject = objConnectAs
                         frmcredentials.ShowDialog()
 
                         If objConnectAs.GetInfo(mVariables.ConMGRPropertyEnum.ConMGRPropertyLoginCanceled) = False Then
@@ -1385,7 +1385,7 @@ ErrHandle:
                                         ' ---------------------------------------------------
 
                                         Dim frmcredentials As New frmConnectAs
-                                        frmcredentials.ConnectAsInfoObject = CType(objConnectAs, Object)
+                                        frmcredentials.ConnectAsInfoObject = objConnectAs
                                         ' ShowDialog blocks until the form closes. The form
                                         ' reports its outcome only through the ConnectAsInfo
                                         ' object, which is why its properties are read back
@@ -1657,7 +1657,7 @@ ErrorHandler:
                                     ' ---------------------------------------------------
 
                                     Dim frmcredentials As New frmConnectAs
-                                    frmcredentials.ConnectAsInfoObject = CType(objConnectAs, Object)
+                                    frmcredentials.ConnectAsInfoObject = objConnectAs
                                     ' The dialog is owned by currentowner when one is given.
                                     ' Passing Nothing behaves like ShowDialog with no argument.
                                     frmcredentials.ShowDialog(CType(currentowner, IWin32Window))
