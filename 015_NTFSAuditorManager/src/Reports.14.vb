@@ -22,7 +22,7 @@ Partial Public Class Reports
     End Function
 
 
-    Private p10BaZ As New NTFSSecurityManagementSuiteCommon.ConnectionManager
+    Private objConnectionMGR As New NTFSSecurityManagementSuiteCommon.ConnectionManager
 
     Private FCzop As String = String.Empty
 

@@ -234,7 +234,7 @@ Partial Public Class Reports
                     AdvancedPermissions = AuditReportInfoSelection.Permissions
                     NTFSSecurityManagementReport.AppPath = GStr_AppPath
                     NTFSSecurityManagementReport.ReportId = reportID
-                    NTFSSecurityManagementReport.ConnectionMGRObject = p10BaZ
+                    NTFSSecurityManagementReport.ConnectionMGRObject = objConnectionMGR
 
                     NTFSSecurityManagementReport.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                     NTFSSecurityManagementReport.MainWindowHandle = PermissionsReportFolderNameWindowHandle

@@ -352,7 +352,7 @@ Partial Public Class Reports
 
             objReports.AppPath = GStr_AppPath
 
-            objReports.ConnectionMGRObject = p10BaZ
+            objReports.ConnectionMGRObject = objConnectionMGR
 
             objReports.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
 

@@ -367,7 +367,7 @@ Partial Public Class Reports
                                    Or GStr_ReportID = "Report226" Or GStr_ReportID = "Report216" Or GStr_ReportID = "Report217" Or GStr_ReportID = "Report218" Or GStr_ReportID = "Report219" Then
                         objBuiltinReports = New NTFSAuditorDataCom.BuiltinReports
                         objBuiltinReports.AppPath = GStr_AppPath
-                        objBuiltinReports.ConnectionMGRObject = p10BaZ
+                        objBuiltinReports.ConnectionMGRObject = objConnectionMGR
                         objBuiltinReports.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                         objBuiltinReports.MainWindowHandle = PermissionsReportFolderNameWindowHandle
                         objBuiltinReports.TimeStampName = objDataHandler.Gstr_TableTimeStamp
@@ -434,7 +434,7 @@ Partial Public Class Reports
                         objBuiltinReports = New NTFSAuditorDataCom.BuiltinReports
                         objBuiltinReports.AppPath = GStr_AppPath
                         objBuiltinReports.ReportId = GStr_ReportID
-                        objBuiltinReports.ConnectionMGRObject = p10BaZ
+                        objBuiltinReports.ConnectionMGRObject = objConnectionMGR
                         objBuiltinReports.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                         objBuiltinReports.MainWindowHandle = PermissionsReportFolderNameWindowHandle
                         objBuiltinReports.IncludeErrorDetails = IncludeErrorDetails
@@ -769,7 +769,7 @@ Partial Public Class Reports
                             ' only the search strings and the interactive state.
                             objBuiltinReports.AppPath = GStr_AppPath
                             objBuiltinReports.ReportId = GStr_ReportID
-                            objBuiltinReports.ConnectionMGRObject = p10BaZ
+                            objBuiltinReports.ConnectionMGRObject = objConnectionMGR
                             objBuiltinReports.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                             objBuiltinReports.MainWindowHandle = PermissionsReportFolderNameWindowHandle
                             objBuiltinReports.SelectedAceTypes = SelectedAceTypes
@@ -849,7 +849,7 @@ Partial Public Class Reports
                             objBuiltinReports = New NTFSAuditorDataCom.BuiltinReports
                             objBuiltinReports.AppPath = GStr_AppPath
                             objBuiltinReports.ReportId = GStr_ReportID
-                            objBuiltinReports.ConnectionMGRObject = p10BaZ
+                            objBuiltinReports.ConnectionMGRObject = objConnectionMGR
                             objBuiltinReports.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                             objBuiltinReports.MainWindowHandle = PermissionsReportFolderNameWindowHandle
 
@@ -1153,7 +1153,7 @@ Partial Public Class Reports
                         AdvancedPermissions = AuditReportInfoSelection.Permissions
                         objBuiltinReports.AppPath = GStr_AppPath
                         objBuiltinReports.ReportId = GStr_ReportID
-                        objBuiltinReports.ConnectionMGRObject = p10BaZ
+                        objBuiltinReports.ConnectionMGRObject = objConnectionMGR
                         objBuiltinReports.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                         objBuiltinReports.MainWindowHandle = PermissionsReportFolderNameWindowHandle
                         objBuiltinReports.ReportName = ReportName

@@ -246,7 +246,7 @@ Partial Public Class Reports
             bClassObj = New BuiltinReports
             bClassObj.AppPath = mGlob.GStr_AppPath
             bClassObj.ReportId = strReportID
-            bClassObj.ConnectionMGRObject = p10BaZ
+            bClassObj.ConnectionMGRObject = objConnectionMGR
             bClassObj.ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
             bClassObj.MainWindowHandle = PermissionsReportFolderNameWindowHandle
             bClassObj.TimeStampName = objDataHandler.Gstr_TableTimeStamp

@@ -6,7 +6,7 @@ Imports NTFSSecurityManagementSuiteCommon
 Partial Public Class Reports
 
     Private HKGYa As Integer
-    Private p10BaZ As New ConnectionManager
+    Private objConnectionMGR As New ConnectionManager
     Private FCzop As String = String.Empty
     Private WsMNu As New List(Of String)
     Private en As New List(Of String)

@@ -179,7 +179,7 @@ Partial Public Class Reports
                     ElseIf Me.IsSearchReport And Not Me.IsAuditReport Then
                         BuiltinReports.AppPath = mGlob.GStr_AppPath
                         BuiltinReports.ReportId = StrReportName
-                        BuiltinReports.ConnectionMGRObject = p10BaZ
+                        BuiltinReports.ConnectionMGRObject = objConnectionMGR
                         BuiltinReports.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                         BuiltinReports.MainWindowHandle = PermissionsReportFolderNameWindowHandle
                         BuiltinReports.SelectedAceTypes = SelectedAceTypes
@@ -240,7 +240,7 @@ Partial Public Class Reports
                         BuiltinReports = New NTFSAuditorDataCom.BuiltinReports
                         BuiltinReports.AppPath = mGlob.GStr_AppPath
                         BuiltinReports.ReportId = StrReportName
-                        BuiltinReports.ConnectionMGRObject = p10BaZ
+                        BuiltinReports.ConnectionMGRObject = objConnectionMGR
                         BuiltinReports.ErrorLogFileName = m_objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                         BuiltinReports.MainWindowHandle = PermissionsReportFolderNameWindowHandle
                         If IsBuiltinReport <> 0 Then

@@ -207,7 +207,7 @@ Partial Public Class Reports
 
                         BuiltinReport.AppPath = mGlob.GStr_AppPath
                         BuiltinReport.ReportId = ReportId
-                        BuiltinReport.ConnectionMGRObject = p10BaZ
+                        BuiltinReport.ConnectionMGRObject = objConnectionMGR
                         BuiltinReport.ErrorLogFileName = .GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                         BuiltinReport.MainWindowHandle = PermissionsReportFolderNameWindowHandle
                         BuiltinReport.TimeStampName = m_objDataHandler.Gstr_TableTimeStamp
@@ -244,7 +244,7 @@ Partial Public Class Reports
 
                         BuiltinReport.AppPath = mGlob.GStr_AppPath
                         BuiltinReport.ReportId = ReportId
-                        BuiltinReport.ConnectionMGRObject = p10BaZ
+                        BuiltinReport.ConnectionMGRObject = objConnectionMGR
                         BuiltinReport.ErrorLogFileName = .GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
                         BuiltinReport.MainWindowHandle = PermissionsReportFolderNameWindowHandle
                         BuiltinReport.TimeStampName = m_objDataHandler.Gstr_TableTimeStamp
