@@ -6,7 +6,7 @@ Partial Public Class Reports
     ''' not yet reported and records their status. Whenever servers or domains is an array, groups
     ''' must be one too, because UBound(groups) is read in every pass.
     ''' </summary>
-    Private Sub i9svdZ(ByRef reportId As String, ByRef windowHandle As Int32, ByRef clearExisting As Boolean, Optional ByRef domains As Object = Nothing, Optional ByRef servers As Object = Nothing, Optional ByRef groups As Object = Nothing)
+    Private Sub CollectGroupMembers(ByRef reportId As String, ByRef windowHandle As Int32, ByRef clearExisting As Boolean, Optional ByRef domains As Object = Nothing, Optional ByRef servers As Object = Nothing, Optional ByRef groups As Object = Nothing)
         ' These are Int16 counters, so each list is limited to 32767 entries.
         Dim itemIndex, memberIndex, domainCount, serverCount, groupIndex, tableIndex As Int16
         Dim reportObject As Object
@@ -91,11 +91,11 @@ Partial Public Class Reports
                             End If
                         Next itemIndex
                         If serverCount > 0 Then
-                            ' The second slot stays Nothing. umzHOZ still gives it a type
+                            ' The second slot stays Nothing. GroupSort still gives it a type
                             ' ("CustomUser") and an empty name.
                             groupList = New Object(1) {}
                             groupList(0) = groups(groupIndex)
-                            Call umzHOZ(groupList, groupTypes)
+                            Call GroupSort(groupList, groupTypes)
                             ' The domain pass below makes the same call with True as the last
                             ' argument.
                             reportObject.GetGroupMembers(serverList, groupList, groupTypes, False)
@@ -132,7 +132,7 @@ Partial Public Class Reports
                         If domainCount > 0 Then
                             groupList = New Object(1) {}
                             groupList(0) = groups(groupIndex)
-                            Call umzHOZ(groupList, groupTypes)
+                            Call GroupSort(groupList, groupTypes)
                             reportObject.GetGroupMembers(domainList, groupList, groupTypes, True)
                             statusName = reportId & "-" & groups(groupIndex)
                             For memberIndex = 0 To UBound(domainList)
@@ -154,7 +154,7 @@ Partial Public Class Reports
     ''' names become "Global". Otherwise the second character picks the type, so "xLSales" becomes
     ''' "Sales" with type "CustomLocal", and any character other than L or G gives "CustomUser".
     ''' </summary>
-    Private Sub umzHOZ(ByRef groupNames As Object(), ByRef groupTypes As Object())
+    Private Sub GroupSort(ByRef groupNames As Object(), ByRef groupTypes As Object())
         Dim index As Int16
         ReDim groupTypes(UBound(groupNames))
         For index = 0 To UBound(groupNames)
