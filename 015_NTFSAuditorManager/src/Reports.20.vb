@@ -50,7 +50,7 @@ Partial Public Class Reports
     ''' file or, with the SQL Server back end, the database; a status table or status of Nothing
     ''' means tblStatus and "D".
     ''' </summary>
-    Private Sub AJr59Z(ByVal strSrc As String, ByVal strReportName As String, ByVal strDbName As String, Optional ByVal strStatusTableName As String = Nothing, Optional ByVal strStatus As String = Nothing)
+    Private Sub SetCollectionStatus(ByVal strSrc As String, ByVal strReportName As String, ByVal strDbName As String, Optional ByVal strStatusTableName As String = Nothing, Optional ByVal strStatus As String = Nothing)
         Dim objConnection As Object = Nothing
         Dim objCommand As Object
         Dim blnSQLServer As Boolean = (ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer)
@@ -73,7 +73,7 @@ Partial Public Class Reports
             objCommand.Parameters.Append(objCommand.CreateParameter("ReportDate", 200, 1, 100, CStr(Now)))
             objCommand.Execute()
         Catch ex As Exception
-            WriteToLog(Err.Number, ex.Message, "Reports", "AJr59Z")
+            WriteToLog(Err.Number, ex.Message, "Reports", "SetCollectionStatus")
         Finally
             If blnSQLServer Then mGlob.CloseDBConnectionEx(objConnection) Else mGlob.CloseConnection(objConnection)
         End Try
