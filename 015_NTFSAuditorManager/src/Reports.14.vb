@@ -5,7 +5,7 @@ Partial Public Class Reports
 #Region "Report"
 
     ''//Set the TabIndex
-    Private HKGYa As Integer
+    Private intTabIndex As Integer
 
     ''' <summary>
     ''' Only Report114 needs criteria before collection. Any other ID, including an empty one, gives
@@ -230,7 +230,7 @@ Partial Public Class Reports
     End Function
 
     Private Sub InitializeVariables()
-        HKGYa = 0
+        intTabIndex = 0
     End Sub
 
     Public Sub New()

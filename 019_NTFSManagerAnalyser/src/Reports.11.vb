@@ -5,7 +5,7 @@ Imports NTFSSecurityManagementSuiteCommon
 
 Partial Public Class Reports
 
-    Private HKGYa As Integer
+    Private intTabIndex As Integer
     Private objConnectionMGR As New ConnectionManager
     Private FCzop As String = String.Empty
     Private WsMNu As New List(Of String)
@@ -199,7 +199,7 @@ Partial Public Class Reports
     End Function
 
     Private Sub ResetCounter()
-        HKGYa = 0
+        intTabIndex = 0
     End Sub
 #End Region
 
