@@ -35,10 +35,10 @@ Partial Public Class Reports
     Private wc933 As String = String.Empty
     Private C6Ev5 As Boolean = False
     ''//Flag to indicate to load build in or report specific option in Lookup
-    Private ct As Boolean = False
+    Private blnLoadBuiltinOption As Boolean = False
     Private cu As Boolean = False
     ''//Column index
-    Private cv As Integer = 0
+    Private intColumnIndex As Integer = 0
     ''//Selected server list
     Private NKTM6Z As New System.Collections.Generic.List(Of String)
 

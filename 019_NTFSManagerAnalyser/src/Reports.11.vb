@@ -14,9 +14,9 @@ Partial Public Class Reports
     Private kNPQXZ As New List(Of String)
     Private wc933 As String = String.Empty
     Private C6Ev5 As Boolean = False
-    Private ep As Boolean = False
+    Private blnLoadBuiltinOption As Boolean = False
     Private eq As Boolean = False
-    Private er As Integer = 0
+    Private intColumnIndex As Integer = 0
     Private NKTM6Z As List(Of String) = New List(Of String)
     Private P9cdAZ As List(Of String) = New List(Of String)
 
