@@ -7,7 +7,7 @@ Imports NTFSSecurityManagementSuiteCommon
 Partial Public Class Reports
 
 #Region "DataMembers"
-    Private cm As TextBox
+    Private txtReportStatus As TextBox
 
     Dim dk As Object
 #End Region
@@ -263,18 +263,18 @@ Partial Public Class Reports
                         ' Four fields here. The default flag used in the earlier string is not
                         ' included.
                         strPermissions = arrSharedFolderNames(intRowCount) & "|" & arrScanResult(intRowCount) & "|" & arrStatus(intRowCount) & "|" & blnPreviousScan
-                        If cm IsNot Nothing Then
-                            ' PermisssionType is ByRef, so the caller sees cm's text.
-                            PermisssionType = cm.Text
+                        If txtReportStatus IsNot Nothing Then
+                            ' PermisssionType is ByRef, so the caller sees txtReportStatus's text.
+                            PermisssionType = txtReportStatus.Text
                         End If
-                        ' When cm has text, only the first non-blank share gets a status, and it
+                        ' When txtReportStatus has text, only the first non-blank share gets a status, and it
                         ' uses that text. Otherwise, every share gets "D".
-                        If cm IsNot Nothing AndAlso cm.Text <> "" Then
+                        If txtReportStatus IsNot Nothing AndAlso txtReportStatus.Text <> "" Then
 
                             Dim strFDT2 As DateTime = DateTime.Now
                             ' MMM and tt follow the current culture, and hh is a 12-hour clock.
                             Dim fdt2 As String = strFDT2.ToString("dd MMM, yyyy hh:mm:ss tt")
-                            UpdateStatus(strPermissions, reportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), cm.Text, CurrentWindowHandle, fdt2)
+                            UpdateStatus(strPermissions, reportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), txtReportStatus.Text, CurrentWindowHandle, fdt2)
 
                             Exit For
 

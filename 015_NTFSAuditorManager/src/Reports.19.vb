@@ -486,20 +486,20 @@ Partial Public Class Reports
                         ' therefore ends with the same value.
                         GStr_ReportSection = ReportDetails(GI_Counter) & "|" & GArr_ControlFlag(GI_Counter) & "|" & AclId(GI_Counter) & "|" & GBln_IncludeShares & "|" & GBln_IncludeMember
 
-                        If Not cm Is Nothing Then
-                            GStr_ProgressText = cm.Text
+                        If Not txtReportStatus Is Nothing Then
+                            GStr_ProgressText = txtReportStatus.Text
                         End If
 
                         ' On this path only the first non-blank row is exported, with the progress
                         ' bar text passed through, and the loop then stops. On the other path
                         ' every row is exported with "D".
-                        If (Not cm Is Nothing) AndAlso cm.Text <> "" Then 'True condition comes for the Agent Direct call.
+                        If (Not txtReportStatus Is Nothing) AndAlso txtReportStatus.Text <> "" Then 'True condition comes for the Agent Direct call.
                             Dim GDt_CallTime As DateTime = DateTime.Now
                             ' The stamp uses a 12-hour clock with an AM/PM designator. The month
                             ' abbreviation and the designator come from the current culture, so
                             ' the text changes with regional settings.
                             Dim GStr_CallDateTime As String = GDt_CallTime.ToString("dd MMM, yyyy hh:mm:ss tt")
-                            UpdateStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), cm.Text, CurrentWindowHandle, GStr_CallDateTime)
+                            UpdateStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), txtReportStatus.Text, CurrentWindowHandle, GStr_CallDateTime)
                             Exit For
                         Else
                             Dim GDt_CallTime As DateTime = DateTime.Now
@@ -885,14 +885,14 @@ Partial Public Class Reports
                             ' exported here where the status key is "Data|True|3|False|False".
                             GStr_ReportSection = ReportDetails(GI_Counter) & "|" & GArr_ControlFlag(GI_Counter) & "|" & AclId(GI_Counter) & "|" & GBln_IncludeShares
 
-                            If Not cm Is Nothing Then
-                                GStr_ProgressText = cm.Text
+                            If Not txtReportStatus Is Nothing Then
+                                GStr_ProgressText = txtReportStatus.Text
                             End If
 
-                            If (Not cm Is Nothing) AndAlso cm.Text <> "" Then 'True condition comes for the Agent Direct call.
+                            If (Not txtReportStatus Is Nothing) AndAlso txtReportStatus.Text <> "" Then 'True condition comes for the Agent Direct call.
                                 Dim GDt_CallTime As DateTime = DateTime.Now
                                 Dim GStr_CallDateTime As String = GDt_CallTime.ToString("dd MMM, yyyy hh:mm:ss tt")
-                                UpdateStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), cm.Text, CurrentWindowHandle, GStr_CallDateTime)
+                                UpdateStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), txtReportStatus.Text, CurrentWindowHandle, GStr_CallDateTime)
                                 Exit For
                             Else
                                 Dim GDt_CallTime As DateTime = DateTime.Now
@@ -1178,14 +1178,14 @@ Partial Public Class Reports
                             ' the status key above has five.
                             GStr_ReportSection = ReportDetails(GI_Counter) & "|" & GArr_ControlFlag(GI_Counter) & "|" & AclId(GI_Counter) & "|" & GBln_IncludeShares
 
-                            If Not cm Is Nothing Then
-                                GStr_ProgressText = cm.Text
+                            If Not txtReportStatus Is Nothing Then
+                                GStr_ProgressText = txtReportStatus.Text
                             End If
 
-                            If (Not cm Is Nothing) AndAlso cm.Text <> "" Then 'True condition comes for the Agent Direct call.
+                            If (Not txtReportStatus Is Nothing) AndAlso txtReportStatus.Text <> "" Then 'True condition comes for the Agent Direct call.
                                 Dim GDt_CallTime As DateTime = DateTime.Now
                                 Dim GStr_CallDateTime As String = GDt_CallTime.ToString("dd MMM, yyyy hh:mm:ss tt")
-                                UpdateStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), cm.Text, CurrentWindowHandle, GStr_CallDateTime)
+                                UpdateStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), txtReportStatus.Text, CurrentWindowHandle, GStr_CallDateTime)
                                 Exit For
                             Else
                                 Dim GDt_CallTime As DateTime = DateTime.Now

@@ -8,7 +8,7 @@ Imports NTFSManagerDataComX64
 #End If
 Partial Public Class Reports
     'Folder Permissions
-    Private ek As System.Windows.Forms.TextBox
+    Private txtReportStatus As System.Windows.Forms.TextBox
 #Region "Search Folder Permission report Using builtin report aceess control"
     'Search Folder or File Permission
     Private Sub SearchSharedFolderPermissions(ByRef StrReportName As String, ByRef IsBuiltinReport As Integer, ByRef IsBackend As Boolean, ByRef ObjectStatus As ObjectTypeEnum, Optional ByRef FolderNames As Object = Nothing, Optional ByRef strQuery As String = Nothing)
@@ -270,18 +270,18 @@ Partial Public Class Reports
                     If Trim(SelectedFolders(i1)) <> "" Then
                         strEndDate = SelectedFolders(i1) & "|" & SharedRowFlagArray(i1) & "|" & InheritanceValueArray(i1) & "|" & ReviewFlag
                         ' strQuery is ByRef, so the caller receives the text box contents whenever
-                        ' ek exists.
-                        If (Not ek Is Nothing) Then
-                            strQuery = ek.Text
+                        ' txtReportStatus exists.
+                        If (Not txtReportStatus Is Nothing) Then
+                            strQuery = txtReportStatus.Text
                         End If
                         ' With query text present, only the first non-blank folder gets a status
                         ' row, holding that text. Otherwise every folder is marked "D" with its
                         ' end time.
-                        If ((Not ek Is Nothing) AndAlso ek.Text <> "") Then
+                        If ((Not txtReportStatus Is Nothing) AndAlso txtReportStatus.Text <> "") Then
                             ' The format uses a 12-hour clock with an AM/PM designator, and the
                             ' month name follows the current culture.
                             strTime = Date.Now.ToString("dd MMM, yyyy hh:mm:ss tt")
-                            ReportOptions.UpdateStatus(strEndDate, StrReportName, CStr(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName("."))), ek.Text, CurrentWindowHandle, strTime)
+                            ReportOptions.UpdateStatus(strEndDate, StrReportName, CStr(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName("."))), txtReportStatus.Text, CurrentWindowHandle, strTime)
                             Exit For
                         Else
                             strEndTime = Date.Now.ToString("dd MMM, yyyy hh:mm:ss tt")

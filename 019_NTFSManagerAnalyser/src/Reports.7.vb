@@ -284,15 +284,15 @@ Partial Public Class Reports
 
                     If Trim(CStr(ShareName(i))) <> "" Then
 
-                        ' GroupName is ByRef, so the caller gets ek.Text back.
-                        If Not ek Is Nothing Then
-                            GroupName = ek.Text
+                        ' GroupName is ByRef, so the caller gets txtReportStatus.Text back.
+                        If Not txtReportStatus Is Nothing Then
+                            GroupName = txtReportStatus.Text
                         End If
 
-                        ' When ek has text, only the first non-blank share gets a record, using
-                        ' ek.Text and the start time, and the loop stops. Otherwise every queued
+                        ' When txtReportStatus has text, only the first non-blank share gets a record, using
+                        ' txtReportStatus.Text and the start time, and the loop stops. Otherwise every queued
                         ' share is marked "D" with the end time.
-                        If Not ek Is Nothing AndAlso ek.Text <> "" Then
+                        If Not txtReportStatus Is Nothing AndAlso txtReportStatus.Text <> "" Then
                             CollectionStartDate = Date.Now()
                             ' Twelve-hour clock with an AM/PM marker, day first, month
                             ' abbreviated.
@@ -304,7 +304,7 @@ Partial Public Class Reports
                             ReportOptions.UpdateStatus(ShareName(i) & "|" & Share(i) & "|" & accessmask(i) & "|" & ReCollectPermissions,
                                                           ReportId,
                                                           IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")),
-                                                          ek.Text,
+                                                          txtReportStatus.Text,
                                                           CurrentWindowHandle, CollectionStartDateString)
                             Exit For
                         Else
