@@ -10,14 +10,14 @@ Partial Public Class Reports
 #Region " ZapSelectedFolders "
 
     ''' <summary>
-    ''' Removes the stored results of one report type, named by r222, for every folder in
+    ''' Removes the stored results of one report type, named by strReportID, for every folder in
     ''' strSelectedFolders. It also removes that report's rows in tblStatus, so the folders can be
     ''' audited again from a clean state. ADConnectionManager.BackEndDatabase decides whether the
     ''' Access file at strFilePath or SQL Server is used; any other value does nothing at all.
     ''' strSelectedFolders must be an array indexed from 0, and an empty array (UBound of -1) runs
     ''' no deletes.
     ''' </summary>
-    Private Sub ZapSelectedFolders(ByRef r222 As String, ByRef strSelectedFolders As Object, ByRef strFilePath As String)
+    Private Sub ZapSelectedFolders(ByRef strReportID As String, ByRef strSelectedFolders As Object, ByRef strFilePath As String)
 
         ' i is a Short, so the loop can cover at most 32,768 entries (indices 0 to 32,767). A
         ' larger upper bound overflows when the loop starts, and the Catch ends the method before
@@ -63,42 +63,42 @@ Partial Public Class Reports
                             strTemp = strSelectedFolders(i) & "%"
 
                             ' Only the report names listed here do anything in this branch. An
-                            ' r222 that matches none of them leaves every table untouched.
-                            If r222 = "Report222" Then
+                            ' strReportID that matches none of them leaves every table untouched.
+                            If strReportID = "Report222" Then
 
                                 ' Result rows are matched on [Folder Path] and security rows on
                                 ' [SecFolderPath]. Both use the same prefix pattern, so a folder's
                                 ' results and its security entries are removed together.
                                 mGlob.Zap("[tblUserGroups-Folders]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblUserGroups-FolderSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ' The status delete also requires ReportName = r222. Status rows
+                                ' The status delete also requires ReportName = strReportID. Status rows
                                 ' that other reports keep for the same folders are left in place.
                                 ' Every branch follows the same order: the result table, then its
                                 ' security table, then tblStatus.
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report211" Then
+                            ElseIf strReportID = "Report211" Then
 
                                 mGlob.Zap("[tblFolders-UserGroups]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblFolders-UserGroups-FolderSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report210" Then
+                            ElseIf strReportID = "Report210" Then
 
                                 ' File-level reports filter on [Folder/File Path] and
                                 ' [SecFolder/FilePath]. tblStatus is still filtered on [Folder
                                 ' Path].
                                 mGlob.Zap("[tblFiles-UserGroups]", strFilePath, "[Folder/File Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblFiles-UserGroups-FileSecurity]", strFilePath, "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report223" Then
+                            ElseIf strReportID = "Report223" Then
 
                                 mGlob.Zap("[tblUserGroups-Files]", strFilePath, "[Folder/File Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblUserGroups-FileSecurity]", strFilePath, "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report212" Then
+                            ElseIf strReportID = "Report212" Then
 
                                 ' Report212 clears the same two tables as Report210. The two
                                 ' differ only in which ReportName the tblStatus delete removes, so
@@ -106,124 +106,124 @@ Partial Public Class Reports
                                 ' these folders.
                                 mGlob.Zap("[tblFiles-UserGroups]", strFilePath, "[Folder/File Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblFiles-UserGroups-FileSecurity]", strFilePath, "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report213" Then
+                            ElseIf strReportID = "Report213" Then
 
                                 mGlob.Zap("[tblFolders-Users-FolderPermissions]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblFolders-User-FolderPermissionsSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report214" Then
+                            ElseIf strReportID = "Report214" Then
 
                                 mGlob.Zap("[tblFolders-Users-EffectivePermissions]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblFolders-User-EffectivePermissionsSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report224" Then
+                            ElseIf strReportID = "Report224" Then
 
                                 mGlob.Zap("[tblFolders-Specific-EffectivePermissions]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblFolders-Specific-EffectivePermissionsSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report215" Then
+                            ElseIf strReportID = "Report215" Then
 
                                 mGlob.Zap("[tblFiles-Users-EffectivePermissions]", strFilePath, "[Folder/File Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblFiles-User-EffectivePermissionsSecurity]", strFilePath, "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report225" Then
+                            ElseIf strReportID = "Report225" Then
 
                                 mGlob.Zap("[tblFiles-Specific-EffectivePermissions]", strFilePath, "[Folder/File Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblFiles-Specific-EffectivePermissionsSecurity]", strFilePath, "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report226" Then
+                            ElseIf strReportID = "Report226" Then
 
                                 mGlob.Zap("[tblFolders-Users-DACFolderPermissions]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblFolders-User-DACFolderPermissionsSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report216" Then
+                            ElseIf strReportID = "Report216" Then
 
                                 ' Report216 and Report226 share these tables. Clearing one also
                                 ' removes the other's results under the same folders; only their
                                 ' tblStatus rows stay apart, by ReportName.
                                 mGlob.Zap("[tblFolders-Users-DACFolderPermissions]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblFolders-User-DACFolderPermissionsSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report218" Then
+                            ElseIf strReportID = "Report218" Then
                                 mGlob.Zap("tblFolders-AppliedPolicy", strFilePath, "1=2")
 
-                            ElseIf r222 = "Report219" Then
+                            ElseIf strReportID = "Report219" Then
 
                                 ' Report219 keeps its results in three tables, so three deletes
                                 ' come before the status delete here.
                                 mGlob.Zap("[tblFolders-SOXPermissions]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblFolders-SOXUserGroups]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblFolders-SOXUserGroups-FolderSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report257" Then
+                            ElseIf strReportID = "Report257" Then
                                 mGlob.Zap("[tblCompare-Folder]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblCompare-FolderSecurity]", strFilePath, "")
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & "And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & "And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report258" Then
+                            ElseIf strReportID = "Report258" Then
                                 mGlob.Zap("[tblCompareExportFile-Folder]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblCompareExportFile-FolderSecurity]", strFilePath, "")
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & "And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & "And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report231" Then
+                            ElseIf strReportID = "Report231" Then
                                 mGlob.Zap("[tblExplicit-Folder]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblExplicit-FolderSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report232" Then
+                            ElseIf strReportID = "Report232" Then
                                 mGlob.Zap("[tblBrokenInheritance-Folder]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblBrokenInheritance-FolderSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report233" Then
+                            ElseIf strReportID = "Report233" Then
                                 mGlob.Zap("[tblOrphaned-Folder]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblOrphaned-FolderSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report234" Then
+                            ElseIf strReportID = "Report234" Then
                                 mGlob.Zap("[tblDisabledAccount-Folder]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblDisabledAccount-FolderSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report235" Then
+                            ElseIf strReportID = "Report235" Then
                                 mGlob.Zap("[tblDestructiveAccess-Folder]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblDestructiveAccess-FolderSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report236" Then
+                            ElseIf strReportID = "Report236" Then
                                 mGlob.Zap("[tblDenyAccess-Folder]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblDenyAccess-FolderSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report237" Then
+                            ElseIf strReportID = "Report237" Then
                                 mGlob.Zap("[tblIndirectInherited-Folder]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblIndirectInherited-FolderSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report238" Then
+                            ElseIf strReportID = "Report238" Then
                                 mGlob.Zap("[tblEffectivePermissions-Folder]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblEffectivePermissions-FolderSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report239" Then
+                            ElseIf strReportID = "Report239" Then
                                 mGlob.Zap("[tblHiddenGroup-Folder]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblHiddenGroup-FolderSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report240" Then
+                            ElseIf strReportID = "Report240" Then
                                 mGlob.Zap("[tblParentFolder-FoldersFiles]", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 mGlob.Zap("[tblParentFolder-FoldersFilesSecurity]", strFilePath, "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
                             End If
 
                         ElseIf IsSearchReport Then
@@ -232,13 +232,13 @@ Partial Public Class Reports
 
                                 mGlob.Zap("[tblFolders-PowerSearch-Property]", strFilePath, "[TaskName]=" & mGlob.Quotes(ReportName))
                                 mGlob.Zap("[tblFolders-PowerSearch-Security]", strFilePath, "[TaskName]=" & mGlob.Quotes(ReportName))
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
                             Else
 
                                 mGlob.Zap("[tblFolders-AuditPowerSearch-Property]", strFilePath, "[TaskName]=" & mGlob.Quotes(ReportName))
                                 mGlob.Zap("[tblFolders-AuditPowerSearch-Security]", strFilePath, "[TaskName]=" & mGlob.Quotes(ReportName))
-                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                mGlob.Zap("tblStatus", strFilePath, "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
                             End If
 
@@ -262,7 +262,7 @@ Partial Public Class Reports
 
                             strTemp = strSelectedFolders(i) & "%"
 
-                            If r222 = "Report222" Then
+                            If strReportID = "Report222" Then
 
                                 ' The whole table name sits inside one pair of brackets. The
                                 ' tables-name prefix, Gstr_TableTaskName and Gstr_TableTimeStamp
@@ -274,159 +274,159 @@ Partial Public Class Reports
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
                                 ' tblStatus carries the same prefix, task part and stamp as the
                                 ' result tables, so each such set has its own status table.
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report211" Then
+                            ElseIf strReportID = "Report211" Then
 
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report223" Then
+                            ElseIf strReportID = "Report223" Then
 
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-Files]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & mGlob.Quotes(strTemp))
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-FileSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report212" Then
-
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
-
-                            ElseIf r222 = "Report210" Then
+                            ElseIf strReportID = "Report212" Then
 
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & mGlob.Quotes(strTemp))
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report219" Then
+                            ElseIf strReportID = "Report210" Then
+
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
+
+                            ElseIf strReportID = "Report219" Then
 
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-SOXPermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-SOXUserGroups]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-SOXUserGroups-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report213" Then
+                            ElseIf strReportID = "Report213" Then
 
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-FolderPermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report214" Then
+                            ElseIf strReportID = "Report214" Then
 
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-EffectivePermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report224" Then
+                            ElseIf strReportID = "Report224" Then
 
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report215" Then
+                            ElseIf strReportID = "Report215" Then
 
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & mGlob.Quotes(strTemp))
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report225" Then
+                            ElseIf strReportID = "Report225" Then
 
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions]", ADConnectionManager.GetSQLDBName(), "[Folder/File Path] like " & mGlob.Quotes(strTemp))
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolder/FilePath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report226" Then
+                            ElseIf strReportID = "Report226" Then
 
                                 ' From here on, several branches build the name without
                                 ' Gstr_TableTaskName. The built name must match the table as it
                                 ' exists, so the two forms cannot be swapped between branches.
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-DACFolderPermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-DACFolderPermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report216" Then
+                            ElseIf strReportID = "Report216" Then
 
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-DACFolderPermissions]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-DACFolderPermissionsSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report218" Then
+                            ElseIf strReportID = "Report218" Then
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-AppliedPolicy]", ADConnectionManager.GetSQLDBName(), "")
 
-                            ElseIf r222 = "Report257" Then
+                            ElseIf strReportID = "Report257" Then
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblCompare-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like" & mGlob.Quotes(strTemp))
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblCompare-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "")
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report258" Then
+                            ElseIf strReportID = "Report258" Then
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblCompareExportFile-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like" & mGlob.Quotes(strTemp))
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblCompareExportFile-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "")
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report231" Then
+                            ElseIf strReportID = "Report231" Then
 
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblExplicit-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblExplicit-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report232" Then
+                            ElseIf strReportID = "Report232" Then
 
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblBrokenInheritance-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblBrokenInheritance-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report233" Then
+                            ElseIf strReportID = "Report233" Then
 
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblOrphaned-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblOrphaned-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report234" Then
+                            ElseIf strReportID = "Report234" Then
 
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDisabledAccount-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDisabledAccount-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report235" Then
+                            ElseIf strReportID = "Report235" Then
 
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDestructiveAccess-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDestructiveAccess-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report236" Then
+                            ElseIf strReportID = "Report236" Then
 
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDenyAccess-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDenyAccess-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report237" Then
+                            ElseIf strReportID = "Report237" Then
 
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblIndirectInherited-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblIndirectInherited-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report238" Then
+                            ElseIf strReportID = "Report238" Then
 
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblEffectivePermissions-Folder]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblEffectivePermissions-FolderSecurity]", ADConnectionManager.GetSQLDBName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report239" Then
+                            ElseIf strReportID = "Report239" Then
 
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblHiddenGroup-Folder]", ADConnectionManager.GetSQLTablesName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblHiddenGroup-FolderSecurity]", ADConnectionManager.GetSQLTablesName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
-                            ElseIf r222 = "Report240" Then
+                            ElseIf strReportID = "Report240" Then
 
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblParentFolder-FoldersFiles]", ADConnectionManager.GetSQLTablesName(), "[Folder Path] like " & mGlob.Quotes(strTemp))
                                 ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblParentFolder-FoldersFilesSecurity]", ADConnectionManager.GetSQLTablesName(), "[SecFolderPath] like " & mGlob.Quotes(strTemp))
-                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
 
                             ElseIf IsSearchReport Then
-                                ' This is reached only when r222 matches none of the names above.
+                                ' This is reached only when strReportID matches none of the names above.
                                 ' IsAuditReport chooses between the plain and the audit search
                                 ' tables, and both pairs use the same filter.
                                 If Not IsAuditReport Then
@@ -434,15 +434,15 @@ Partial Public Class Reports
                                     ' by folder. The whole task's rows therefore go on the first
                                     ' selected folder, and the same task-wide delete repeats for
                                     ' every later folder. The task filter uses the ReportName
-                                    ' member, while the tblStatus delete still matches r222 and
+                                    ' member, while the tblStatus delete still matches strReportID and
                                     ' the folder pattern.
                                     ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Property]", ADConnectionManager.GetSQLDBName(), "[TaskName]=" & mGlob.Quotes(ReportName))
                                     ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Security]", ADConnectionManager.GetSQLDBName(), "[TaskName]=" & mGlob.Quotes(ReportName))
-                                    ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                    ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
                                 Else
                                     ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Property]", ADConnectionManager.GetSQLDBName(), "[TaskName]=" & mGlob.Quotes(ReportName))
                                     ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security]", ADConnectionManager.GetSQLDBName(), "[TaskName]=" & mGlob.Quotes(ReportName))
-                                    ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(r222))
+                                    ZapSQLTableWithConnection(id, "[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblStatus]", ADConnectionManager.GetSQLDBName(), "[Folder Path] like " & mGlob.Quotes(strTemp) & " And ReportName = " & mGlob.Quotes(strReportID))
                                 End If
                             End If
 
