@@ -9,7 +9,7 @@ Partial Public Class Reports
 #Region "DataMembers"
     Private txtReportStatus As TextBox
 
-    Dim dk As Object
+    Dim objSharedFolderNames As Object
 #End Region
 
 #Region "Reports Builtin - Folder Permission Reporting"
@@ -199,8 +199,8 @@ Partial Public Class Reports
                 Next
 
             End If
-            ' dk keeps a reference to the names array after the local is cleared in cleanup.
-            dk = arrSharedFolderNames
+            ' objSharedFolderNames keeps a reference to the names array after the local is cleared in cleanup.
+            objSharedFolderNames = arrSharedFolderNames
 
             ' Zero recorded shares skips both the report and the status update.
             If intRecordCount > 0 Then
