@@ -10,7 +10,7 @@ Partial Public Class Reports
 	''' Every property here reads the current tab name through this field, so it must reference a
 	''' DataHandler before any of them is read.
 	''' </summary>
-	Private yqOS1 As NTFSManagerAnalyser.DataHandler
+	Private objDataHandler As NTFSManagerAnalyser.DataHandler
 
     ''' <summary>
     ''' Caption for the second filter list. Its cases must stay in step with GetCriteria2, so a
