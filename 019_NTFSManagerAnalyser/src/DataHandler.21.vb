@@ -15,7 +15,7 @@ Partial Public Class DataHandler
     Private Sub CheckScheduleNewTablesSQL(ByRef DestFile As String, ByRef specProject As String, ByVal DefaultPath As String)
 
         Dim Conn As Object = Nothing
-        Dim bolAddDateTimeCols As Boolean     'Flag added for Ticker ID 35453 - CheckScheduleNewTablesSQL function in datahandler module does not add the datetime columns
+        Dim bolAddDateTimeCols As Boolean     'Flag added as CheckScheduleNewTablesSQL function in datahandler module does not add the datetime columns
         Try
 
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
@@ -25,8 +25,6 @@ Partial Public Class DataHandler
                     Exit Sub
                 End If
 
-                'Ticker ID 30733
-                'Change for Ticker ID: 34639
                 If specProject = "DomainList" Or specProject = "ServerList" Then
                     ' The DomainList and ServerList projects only get the server and domain column
                     ' changes below. They leave before any task, schedule or report table is
@@ -41,7 +39,6 @@ Partial Public Class DataHandler
                     End If
 
 
-                    'Ticker ID 35329
                     If F_TableExists(DestFile, "tblDomains") Then
                         ' Runs on every call while the table exists. Altering a column to the size
                         ' it already has changes nothing, so the statement can be repeated.
@@ -49,7 +46,6 @@ Partial Public Class DataHandler
 
                     End If
 
-                    'Ticker ID 35330
                     If F_TableExists(DestFile, "tblServers") Then
                         Conn.Execute("ALTER TABLE [tblServers] ALTER COLUMN [Domain Name] nvarchar(255)")
                         Conn.Execute("ALTER TABLE [tblServers] ALTER COLUMN [Host Name] nvarchar(255)")
@@ -61,8 +57,6 @@ Partial Public Class DataHandler
                     ' called on this path too.
                     Exit Sub
                 Else
-                    'ticket id 5048
-                    'ticket id 1176
                     If Not F_TableExists(DestFile, "tbltCustomList") Then
                         Conn.Execute("Create table tbltCustomList (TaskName nvarchar(255), ReportID nvarchar(50), [NodeText] nvarchar (255), [NodeTag] nvarchar(50))", , 128S)
                     End If
@@ -93,7 +87,7 @@ Partial Public Class DataHandler
                     If Not F_TableExists(DestFile, "tblManagerAceTypes") Then
                         Conn.Execute("Create Table [tblManagerAceTypes]        ([TaskName] nvarchar(255),  [Name] nvarchar(25))", , 128S)
                     End If
-                    'Ticker Id : 29555 - Task Name does not appears in the list, if you have saved a task with name a-1.xml
+                    'Task Name does not appears in the list, if you have saved a task with name a-1.xml
                     If Not F_TableExists(DestFile, "tblManagerApplyontoOption") Then
                         Conn.Execute("Create Table [tblManagerApplyontoOption]        ([TaskName] nvarchar(255),  [Name] nvarchar(255),  [Mode] nvarchar(3))", , 128S)
                     End If
@@ -117,7 +111,7 @@ Partial Public Class DataHandler
                             "[CopyInheritance] nvarchar(3), " & _
                             "[RemoveInheritance] nvarchar(3))", , 128S)
 
-                        'Ticker ID 29582 - manager settings are removed when the manager task is saved
+                        'manager settings are removed when the manager task is saved
                         ' It is removed from the table as the CheckColumnExistsEx checks for the [ResetAllAccountMode] column which was a new one added on 1.4.0 versions. it was added twice.
                     End If
 
@@ -184,7 +178,7 @@ Partial Public Class DataHandler
 
 
                     'Check for Min Version 3.1 tables
-                    'Ticker Id 30733 - the servertype property for domains are not expanded automatically
+                    'the servertype property for domains are not expanded automatically
                     If F_TableExists(DestFile, "tblScheduleMain") Then
                         If Not CheckFieldExists(DestFile, "tblScheduleMain", "[TaskType]") Then
                             Conn.Execute("alter table tblScheduleMain Add [TaskType] nvarchar(50)", , 128S)
@@ -200,20 +194,20 @@ Partial Public Class DataHandler
 
                     'Scheduler New Table And frequent Changes
                     bolAddDateTimeCols = False
-                    'Added Ticket ID: 35532 - New table named tblDomainSummaryHostsList  is added.
+                    'New table named tblDomainSummaryHostsList  is added.
                     If Not F_TableExists(DestFile, "tblDomainSummaryHostsList") Then
                         bolAddDateTimeCols = True
                         Conn.Execute("Create table tblDomainSummaryHostsList ([TaskName] nvarchar(255), [Report Name] nvarchar(80), [Domain Name] nvarchar(255), [Host Name] nvarchar(255))", , 128S)
                     End If
 
-                    'Added Ticket ID: 35532 - New table named tblDomainScanOption  is added.
+                    'New table named tblDomainScanOption  is added.
                     If Not F_TableExists(DestFile, "tblDomainScanOption") Then
                         bolAddDateTimeCols = True
                         Conn.Execute("Create table tblDomainScanOption ([TaskName] nvarchar(255), [Report Name] nvarchar(80), [Domain Name] nvarchar(255), [Scan Option] Integer)", , 128S)
                     End If
 
                     If Not F_TableExists(DestFile, "tblScheduledReports") Then
-                        'Ticker ID:35453 - Added  two more columns "[Email Format] nvarchar (6), [Email] nvarchar (6) in older schedule task for easy migration in the tblScheduledReports
+                        'Added  two more columns "[Email Format] nvarchar (6), [Email] nvarchar (6) in older schedule task for easy migration in the tblScheduledReports
                         bolAddDateTimeCols = True
                         ' The address, body and display name columns use nvarchar(max). This lifts
                         ' the 4000-character cap of a sized nvarchar, so long recipient lists fit.
@@ -239,7 +233,7 @@ Partial Public Class DataHandler
                         ' Runs only together with the migration above, that is, on the call that
                         ' creates one of the three scheduler tables.
                         AddDateTimeColumns(DestFile, "")
-                        'Ticker ID: 35542 - DC and SB entries are changed as OS type and Server type in the criteria2 table
+                        'DC and SB entries are changed as OS type and Server type in the criteria2 table
                         Conn.Execute("Update tblcriteria1 set criteria1 = " & Quotes("OS type (e.g. Windows 2000 Server)") & " where criteria1 = " & Quotes("OS type (ex: Windows 2000 Server)"), , 128S)
                         ' This and the previous update replace the stored criteria text that uses
                         ' the "ex:" wording with the "e.g." wording. Rows that already hold the
@@ -248,17 +242,14 @@ Partial Public Class DataHandler
                         Conn.Execute("update tblcriteria1 set criteria1 = " & Quotes("Server type (e.g. Domain Controller, Member Server)") & " where criteria1 = " & Quotes("Server type (ex: Domain Controller, Member Server)"), , 128S)
 
                     Else
-                        'to handle issue:118
                         If F_TableExists(DestFile, "tblDomainSummaryHostsList") Then
                             ' Reached when all three scheduler tables already existed. Widening to
                             ' nvarchar(255) keeps the stored values. Repeating it on later calls
                             ' changes nothing, since the column is then already that size.
                             Conn.Execute("ALTER TABLE [tblDomainSummaryHostsList] ALTER COLUMN [Domain Name] nvarchar(255)")
                             Conn.Execute("ALTER TABLE [tblDomainSummaryHostsList] ALTER COLUMN [Host Name] nvarchar(255)")
-                            'Ticket-687 and issue-450 fixed in this version
                         End If
 
-                        'Ticker ID:21296, 39310
                         If F_TableExists(DestFile, "tblDomainScanOption") Then
                             Conn.Execute("ALTER TABLE [tblDomainScanOption] ALTER COLUMN [Domain Name] nvarchar(255)")
                         End If
@@ -295,12 +286,12 @@ Partial Public Class DataHandler
                         Conn.Execute("Create table [tblReportHostInputSettings] ([Domain Name] nvarchar(255), [TaskName] nvarchar(255), [Report Name] nvarchar(55), [Host Input Option] Integer, [Profile Name] nvarchar(150), [Profile Type] Integer)", , 128S)
                     End If
 
-                    'Ticker ID: 41130 - Auto Enum Dialog doesn't populate the saved report results hosts
+                    'Auto Enum Dialog doesn't populate the saved report results hosts
                     If Not CheckFieldExists(DestFile, "tblSchedules", "[Host Input Option]") Then
                         Conn.Execute("ALTER TABLE tblSchedules ADD [Host Input Option] Integer", , 128S)
                     End If
 
-                    'Ticker ID: 41479, 42441 - timebomb due to host size exceeds criteria 1 size
+                    'timebomb due to host size exceeds criteria 1 size
                     If F_TableExists(DestFile, "tblFilter") Then
                         ' Host Name in the filter and custom view tables is widened to the
                         ' nvarchar(255) used by the host columns elsewhere. This runs on every

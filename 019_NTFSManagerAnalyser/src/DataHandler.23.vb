@@ -421,9 +421,7 @@ Partial Public Class DataHandler
                             ' tblAllAccounts caps Account Name at 255 characters, while
                             ' tblDCAllAccounts below uses nvarchar(max) for the same column.
                             lObj_DBCommand.Execute("Create Table  [" & lstr_TableName & "tblAllAccounts] ([DomainName] nvarchar(255),[ServerName] nvarchar(255), [Account Name] nvarchar(255), [Account Type] nvarchar(25),[Account SID] nvarchar(255))", , adExecuteNoRecords)
-                            'Bug 2679 STARTS HERE
                             lObj_DBCommand.Execute("Create Table  [" & lstr_TableName & "tblDCAllAccounts] ([DomainName] nvarchar(255),[ServerName] nvarchar(255), [Account Name] nvarchar(max), [Account Type] nvarchar(25),[Account SID] nvarchar(255))", , adExecuteNoRecords)
-                            'Bug 2679 ENDS HERE
                             lObj_DBCommand.Execute("Create Table  [" & lstr_TableName & "tblShares]      ([DomainName] nvarchar(255), [ServerName] nvarchar(255), [Share Name] nvarchar(255), [Share Path] nvarchar(255))", , adExecuteNoRecords)
                             ' Enumerator creates its own tables before the default set, the
                             ' reverse of Domains and Resources.

@@ -173,7 +173,7 @@ DisplayTab_Error:
             While Not TaskRecordSet.EOF
                 'Check TaskName Of Summary
                 'If data exists in tblDomSummaryHostsList 
-                'Then alone insert Existing domains in TaskRecordSet Based on the TaskName of summary Mantis Id - 1136
+                'Then alone insert Existing domains in TaskRecordSet Based on the TaskName of summary
                 bSummaryHostExist = HasData("Select [TaskName] from tblDomSummaryHostsList  where [TaskName] = " & Quotes("summary") & " and [Domain Name] = " & Quotes(TaskRecordSet("Domain Name").Value), m_sWorkingPath)
                 ' This is reset for every row so that a row which builds no query does not run the
                 ' previous row's insert again. Len(Nothing) is 0.
@@ -189,7 +189,7 @@ DisplayTab_Error:
                     sConnection = sInsertQuery & ") Values(" & Quotes(TaskRecordSet("Domain Name").Value) & ", " & CStr(1) & ", " & Quotes("Domains-Summary") & ")"
                 End If
                 '       checking whether sconnection is nothing or not and execute the query
-                '       based upon that condition (Mantis id :801)
+                '       based upon that condition
                 If Len(sConnection) > 0 Then
                     ConnectRs.Execute(sConnection, , 128)
                 End If
