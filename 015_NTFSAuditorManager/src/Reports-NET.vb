@@ -35,7 +35,7 @@ Partial Public Class Reports
         ' i is a Short, so a criteria array with more than 32768 elements would overflow the loop
         ' counter.
         Dim i As Short
-        If Sqlstr = "Report1" Then '#57430
+        If Sqlstr = "Report1" Then
             ' Trusts are filtered by domain only. Here, and in most reports below, detail1 of
             ' tblReportConfig supplies the selected domains.
             GetSQL = " From tblTrust Where DomainName in  (Select detail1 from tblReportConfig Where detail1 <> null)"
@@ -348,7 +348,7 @@ Partial Public Class Reports
                 GetSQL = GetSQL & " And " & sharePath
             End If
 
-        ElseIf Sqlstr = "Report226" Then  '#58431
+        ElseIf Sqlstr = "Report226" Then
             Dim reportName As String = ""
             Dim sharePath As String = ""
             ' Get the active link 
@@ -445,7 +445,7 @@ Partial Public Class Reports
                 GetSQL = GetSQL & " And " & sharePath
             End If
 
-        ElseIf Sqlstr = "Report225" Then '#58431
+        ElseIf Sqlstr = "Report225" Then
             Dim reportName As String = ""
             Dim sharePath As String = ""
             ' Get the active link 

@@ -258,7 +258,7 @@ Partial Public Class Reports
 
 				Case "Report217"
 					Return "[Domain Name], [Policy Name], [Rule Name] , [Rule Condition],[User Name] , [Access Type], [Security]"
-					'--CR Included the Rule Details fields in DACLs-Access Rule report----
+					'--Included the Rule Details fields in DACLs-Access Rule report----
 				Case "Report218"
 					Return "[Folder Path], [Sub-Folders], [Owner], [Applied Policy]"
 				Case "Report257"
@@ -297,7 +297,7 @@ Partial Public Class Reports
 					Else
 						Return "[Full Path],[Folder Path],  [Sub-Folders], [Object Type], [Owner], [User Name],[Account Type],[Access Type],[Inherited], [Security], [Apply To]"
 					End If
-					'CR  Included the InheritedFrom field in Files And Folders Access Control Report
+					'Included the InheritedFrom field in Files And Folders Access Control Report
 				Case "Report237"
 					Return "[Full Path],[Folder Path], [Sub-Folders], [Object Type], [Owner], [User Name], [Account Type], [Access Type], [Security], [Inherited], [Apply To],[Inherited From]"
 				Case "Report238"
@@ -317,7 +317,7 @@ Partial Public Class Reports
 				' Only search reports get columns here. Any other unknown key returns
 				' String.Empty.
 				Case Else
-					'--CR Included the Advanced and Basic Permissions in Search and Audittrail Report---
+					'--Included the Advanced and Basic Permissions in Search and Audittrail Report---
 					If IsSearchReport Then
 
 						' With ExactPermissions False, some lists add an extra-permissions column
@@ -349,7 +349,7 @@ Partial Public Class Reports
 								' Non-audit reports choose between [Permissions] and [Special
 								' Permissions] by IsBasic alone.
 								If IsAuditReport = False Then
-									'--- CR Advanced 200172 - Files and Folders Access- Crystal report not showing the security information when set to special permissions
+									'--- Files and Folders Access- Crystal report not showing the security information when set to special permissions
 									If Me.IsBasic Then
 										Return "[Full Path],[Folder/File Path],[Object Type],[Folder/File Name],[Permissions],[Access Control Type],[Inherited], [Owner], [User/Group Name],[SID]"
 									Else
@@ -389,7 +389,7 @@ Partial Public Class Reports
 								Return "[Full Path],[Folder/File Path],[Object Type],[Folder/File Name],[Permissions],[Access Control Type],[Inherited], [Owner], [User/Group Name],[SID]"
 							Else
 								If IsAuditReport = False Then
-									'--- CR Advanced 200172 - Files and Folders Access- Crystal report not showing the security information when set to special permissions
+									'--- Files and Folders Access- Crystal report not showing the security information when set to special permissions
 									If Me.IsBasic Then
 										Return "[Full Path],[Folder/File Path],[Object Type],[Folder/File Name],[Permissions],[Access Control Type],[Inherited], [Owner], [User/Group Name],[SID]"
 									Else
