@@ -10,7 +10,7 @@ Partial Public Class PermissionManager
     ''' remove method. Shared by all remove methods; each one resets it to False before its own
     ''' pass.
     ''' </summary>
-    Private js As Boolean
+    Private blnRecheckInheritance As Boolean
     ''' <summary>
     ''' False when the access rules were already protected, True otherwise. It is captured before
     ''' any change and passed to op.
@@ -39,7 +39,7 @@ Partial Public Class PermissionManager
             ' Only the Access section is read, so owner and audit entries are never part of what
             ' gets written back.
             nffyr = System.IO.Directory.GetAccessControl(path, AccessControlSections.Access)
-            js = False
+            blnRecheckInheritance = False
             If nffyr.AreAccessRulesProtected = True Then
                 jiv91Z = False
             Else
@@ -47,7 +47,7 @@ Partial Public Class PermissionManager
             End If
             For Each account As String In SelectedAccounts
                 ' An empty result means the account could not be resolved. It is reported and
-                ' skipped, and js is still set so op runs.
+                ' skipped, and blnRecheckInheritance is still set so op runs.
                 cRFmT = GetSidValue(account, path)
                 If Not cRFmT = String.Empty Then
                     ' Explicit rules only, with identities given as SIDs, so they can be compared
@@ -66,7 +66,7 @@ Partial Public Class PermissionManager
                                         ' place.
                                         Dim xTtaJZ1 As New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                                         nffyr.RemoveAccessRule(xTtaJZ1)
-                                        js = True
+                                        blnRecheckInheritance = True
                                         ' In the Allow and Deny modes only the first matching rule
                                         ' per account is changed.
                                         Exit For
@@ -75,7 +75,7 @@ Partial Public Class PermissionManager
                                     If xTtaJZ.AccessControlType = AccessControlType.Deny Then
                                         Dim xTtaJZ1 As New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                                         nffyr.RemoveAccessRule(xTtaJZ1)
-                                        js = True
+                                        blnRecheckInheritance = True
                                         Exit For
                                     End If
                                 ElseIf (SelectedAceTypelist.Contains("Both")) Then
@@ -83,7 +83,7 @@ Partial Public Class PermissionManager
                                     ' the account is trimmed, Allow and Deny alike.
                                     Dim xTtaJZ1 As New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                                     nffyr.RemoveAccessRule(xTtaJZ1)
-                                    js = True
+                                    blnRecheckInheritance = True
                                 End If
                             End If
                         Catch ex As Exception
@@ -92,14 +92,14 @@ Partial Public Class PermissionManager
                                 ErrorDescription.Add(Err.Description)
                             End If
                             mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveDirectorySelectedAccounts")
-                            js = True
+                            blnRecheckInheritance = True
                         End Try
                     Next
                 Else
                     IsErrorFreeStatus = False
                     ErrorDescription.Add("Unable to Remove the Selected Account: " & account & " from the Directory " & path & " permission list")
                     mGlob.WriteToLog(Err.Number, "Unable to Remove the Selected Account: " & account & " from the Directory " & path & " permission list", "DataCom-Permission Manager", "RemoveDirectorySelectedAccount")
-                    js = True
+                    blnRecheckInheritance = True
                 End If
             Next
             setDirectoryController(nffyr, dirInfo)
@@ -112,12 +112,12 @@ Partial Public Class PermissionManager
                     If xTtaJZ.IsInherited = False And xTtaJZ.FileSystemRights = FileSystemRights.Synchronize Then
                         Dim xTtaJZ1 As New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                         nffyr.RemoveAccessRuleAll(xTtaJZ1)
-                        js = True
+                        blnRecheckInheritance = True
                     End If
                 Next
                 setDirectoryController(nffyr, dirInfo)
             End If
-            If js = True Then
+            If blnRecheckInheritance = True Then
                 CheckandAllowInheritance(path, jiv91Z)
             End If
         Catch ex As Exception
@@ -126,7 +126,7 @@ Partial Public Class PermissionManager
                 ErrorDescription.Add(Err.Description)
             End If
             mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveDirectorySelectedAccounts")
-            js = True
+            blnRecheckInheritance = True
         End Try
     End Sub
 
@@ -198,7 +198,7 @@ Partial Public Class PermissionManager
             Dim fileInfo As FileInfo = New FileInfo(path)
             ks = CollectSelectedPermission()
             IGQCrZ = System.IO.File.GetAccessControl(path, AccessControlSections.Access)
-            js = False
+            blnRecheckInheritance = False
             If IGQCrZ.AreAccessRulesProtected = True Then
                 jiv91Z = False
             Else
@@ -214,20 +214,20 @@ Partial Public Class PermissionManager
                                     If xTtaJZ.AccessControlType = AccessControlType.Allow Then
                                         Dim xTtaJZ1 As New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                                         IGQCrZ.RemoveAccessRule(xTtaJZ1)
-                                        js = True
+                                        blnRecheckInheritance = True
                                         Exit For
                                     End If
                                 ElseIf (SelectedAceTypelist.Contains("Deny")) Then
                                     If xTtaJZ.AccessControlType = AccessControlType.Deny Then
                                         Dim xTtaJZ1 As New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                                         IGQCrZ.RemoveAccessRule(xTtaJZ1)
-                                        js = True
+                                        blnRecheckInheritance = True
                                         Exit For
                                     End If
                                 ElseIf (SelectedAceTypelist.Contains("Both")) Then
                                     Dim xTtaJZ1 As New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                                     IGQCrZ.RemoveAccessRule(xTtaJZ1)
-                                    js = True
+                                    blnRecheckInheritance = True
                                 End If
                             End If
                         Catch ex As Exception
@@ -236,14 +236,14 @@ Partial Public Class PermissionManager
                                 ErrorDescription.Add(Err.Description)
                             End If
                             mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveFileSelectedAccounts")
-                            js = True
+                            blnRecheckInheritance = True
                         End Try
                     Next
                 Else
                     IsErrorFreeStatus = False
                     ErrorDescription.Add("Unable to Remove the Selected Account: " + account + " from the path " + path)
                     mGlob.WriteToLog(Err.Number, "Unable to Remove the Selected Account: " + account + " from the path " + path, "DataCom-Permission Manager", "RemoveFileSelectedAccount")
-                    js = True
+                    blnRecheckInheritance = True
                 End If
             Next
             setFilecontroller(IGQCrZ, fileInfo)
@@ -253,12 +253,12 @@ Partial Public Class PermissionManager
                     If xTtaJZ.IsInherited = False And xTtaJZ.FileSystemRights = FileSystemRights.Synchronize Then
                         Dim xTtaJZ1 As New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                         IGQCrZ.RemoveAccessRule(xTtaJZ1)
-                        js = True
+                        blnRecheckInheritance = True
                     End If
                 Next
                 setFilecontroller(IGQCrZ, fileInfo)
             End If
-            If js = True Then
+            If blnRecheckInheritance = True Then
                 CheckandAllowInheritance(path, jiv91Z)
             End If
         Catch ex As Exception
@@ -267,7 +267,7 @@ Partial Public Class PermissionManager
                 ErrorDescription.Add(Err.Description)
             End If
             mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveFileSelectedAccounts")
-            js = True
+            blnRecheckInheritance = True
         End Try
     End Sub
 
@@ -449,7 +449,7 @@ Partial Public Class PermissionManager
         Try
             dirInfo = New DirectoryInfo(path)
             nffyr = System.IO.Directory.GetAccessControl(path, AccessControlSections.Access)
-            js = False
+            blnRecheckInheritance = False
             If nffyr.AreAccessRulesProtected = True Then
                 jiv91Z = False
             Else
@@ -472,11 +472,11 @@ Partial Public Class PermissionManager
                                         ' rule.
                                         NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                                         nffyr.RemoveAccessRule(NMCrl)
-                                        js = True
+                                        blnRecheckInheritance = True
                                     Else
                                         NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, FileSystemRights.FullControl, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                                         nffyr.RemoveAccessRuleAll(NMCrl)
-                                        js = True
+                                        blnRecheckInheritance = True
                                     End If
                                 Catch ex As Exception
                                     ' The failure is only logged here and does not clear
@@ -490,7 +490,7 @@ Partial Public Class PermissionManager
                                     ' given, so FullControl here only fills the argument.
                                     NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, FileSystemRights.FullControl, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                                     nffyr.RemoveAccessRuleAll(NMCrl)
-                                    js = True
+                                    blnRecheckInheritance = True
                                 End If
                             End If
                         Catch ex As Exception
@@ -499,13 +499,13 @@ Partial Public Class PermissionManager
                                 ErrorDescription.Add(Err.Description)
                             End If
                             mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveselectedDirAccountwithoutpermissionSelection")
-                            js = True
+                            blnRecheckInheritance = True
                         End Try
                     Next
                 End If
             Next
             setDirectoryController(nffyr, dirInfo)
-            If js = True Then
+            If blnRecheckInheritance = True Then
                 CheckandAllowInheritance(path, jiv91Z)
             End If
         Catch ex As Exception
@@ -514,7 +514,7 @@ Partial Public Class PermissionManager
                 ErrorDescription.Add(Err.Description)
             End If
             mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveselectedDirAccountwithoutpermissionSelection")
-            js = True
+            blnRecheckInheritance = True
         End Try
     End Sub
 

@@ -77,7 +77,7 @@ Partial Public Class PermissionManager
             ' Only the DACL section is read.
             IGQCrZ = File.GetAccessControl(filePath, AccessControlSections.Access)
 
-            js = False
+            blnRecheckInheritance = False
             If IGQCrZ.AreAccessRulesProtected Then
                 jiv91Z = False
             Else
@@ -100,7 +100,7 @@ Partial Public Class PermissionManager
                             If xTtaJZ.IsInherited = False And String.Equals(cRFmT, xTtaJZ.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) Then
                                 NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                                 IGQCrZ.RemoveAccessRule(NMCrl)
-                                js = True
+                                blnRecheckInheritance = True
                             End If
                         Catch ex As Exception
                             IsErrorFreeStatus = False
@@ -108,7 +108,7 @@ Partial Public Class PermissionManager
                             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveselectedfileAccountwithoutpermissionSelection")
                             ' A failed entry still marks the file as changed, so op is still
                             ' called below.
-                            js = True
+                            blnRecheckInheritance = True
                         End Try
                     Next
                 End If
@@ -117,14 +117,14 @@ Partial Public Class PermissionManager
             ' Called even when no entry matched.
             setFilecontroller(IGQCrZ, ffileInfo)
 
-            If js = True Then
+            If blnRecheckInheritance = True Then
                 CheckandAllowInheritance(filePath, jiv91Z)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
             If ErrorDescription.Contains(Err.Description) = False Then ErrorDescription.Add(Err.Description)
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveselectedfileAccountwithoutpermissionSelection")
-            js = True
+            blnRecheckInheritance = True
         End Try
     End Sub
 
@@ -137,7 +137,7 @@ Partial Public Class PermissionManager
             objDirInfo = New DirectoryInfo(strDirPath)
             nffyr = Directory.GetAccessControl(strDirPath, AccessControlSections.Access)
 
-            js = False
+            blnRecheckInheritance = False
             If nffyr.AreAccessRulesProtected Then
                 jiv91Z = False
             Else
@@ -154,31 +154,31 @@ Partial Public Class PermissionManager
                             ' RemoveAccessRuleAll matches on SID and allow/deny type only, so
                             ' every entry of that account and type goes, not just this one.
                             nffyr.RemoveAccessRuleAll(NMCrl)
-                            js = True
+                            blnRecheckInheritance = True
                         Else
                             NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, FileSystemRights.FullControl, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                             nffyr.RemoveAccessRuleAll(NMCrl)
-                            js = True
+                            blnRecheckInheritance = True
                         End If
                     End If
                 Catch ex As Exception
                     IsErrorFreeStatus = False
                     If ErrorDescription.Contains(Err.Description) = False Then ErrorDescription.Add(Err.Description)
                     NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveallDirAccountwithoutpermissionSelection")
-                    js = True
+                    blnRecheckInheritance = True
                 End Try
             Next
             ' Called once after the loop, even if some entries failed.
             setDirectoryController(nffyr, objDirInfo)
 
-            If js = True Then
+            If blnRecheckInheritance = True Then
                 CheckandAllowInheritance(strDirPath, jiv91Z)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
             If ErrorDescription.Contains(Err.Description) = False Then ErrorDescription.Add(Err.Description)
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveallDirAccountwithoutpermissionSelection")
-            js = True
+            blnRecheckInheritance = True
         End Try
 
     End Sub
@@ -245,7 +245,7 @@ Partial Public Class PermissionManager
         Try
             ffileInfo = New FileInfo(filePath)
             IGQCrZ = File.GetAccessControl(filePath, AccessControlSections.Access)
-            js = False
+            blnRecheckInheritance = False
             If IGQCrZ.AreAccessRulesProtected Then
                 jiv91Z = False
             Else
@@ -257,30 +257,30 @@ Partial Public Class PermissionManager
                         If xTtaJZ.FileSystemRights <> 268435456 And xTtaJZ.FileSystemRights <> -536805376 And xTtaJZ.FileSystemRights <> -1610612736 Then
                             NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                             IGQCrZ.RemoveAccessRule(NMCrl)
-                            js = True
+                            blnRecheckInheritance = True
                         Else
                             NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, FileSystemRights.FullControl, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                             IGQCrZ.RemoveAccessRule(NMCrl)
-                            js = True
+                            blnRecheckInheritance = True
                         End If
                     End If
                 Catch ex As Exception
                     IsErrorFreeStatus = False
                     If ErrorDescription.Contains(Err.Description) = False Then ErrorDescription.Add(Err.Description)
                     NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveallFileAccountwithoutpermissionSelection")
-                    js = True
+                    blnRecheckInheritance = True
                 End Try
             Next
             setFilecontroller(IGQCrZ, ffileInfo)
 
-            If js = True Then
+            If blnRecheckInheritance = True Then
                 CheckandAllowInheritance(filePath, jiv91Z)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
             If ErrorDescription.Contains(Err.Description) = False Then ErrorDescription.Add(Err.Description)
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveallFileAccountwithoutpermissionSelection")
-            js = True
+            blnRecheckInheritance = True
         End Try
     End Sub
 
@@ -296,7 +296,7 @@ Partial Public Class PermissionManager
             ks = CollectSelectedPermission()
             nffyr = Directory.GetAccessControl(strDirPath, AccessControlSections.Access)
 
-            js = False
+            blnRecheckInheritance = False
             If nffyr.AreAccessRulesProtected Then
                 jiv91Z = False
             Else
@@ -311,18 +311,18 @@ Partial Public Class PermissionManager
                             ' holding more than that keeps the rest.
                             NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                             nffyr.RemoveAccessRule(NMCrl)
-                            js = True
+                            blnRecheckInheritance = True
                         ElseIf SelectedAceTypelist.Contains("Allow") Then
                             If xTtaJZ.AccessControlType = AccessControlType.Allow Then
                                 NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                                 nffyr.RemoveAccessRule(NMCrl)
-                                js = True
+                                blnRecheckInheritance = True
                             End If
                         ElseIf SelectedAceTypelist.Contains("Deny") Then
                             If xTtaJZ.AccessControlType = AccessControlType.Deny Then
                                 NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                                 nffyr.RemoveAccessRule(NMCrl)
-                                js = True
+                                blnRecheckInheritance = True
                             End If
                         End If
 
@@ -331,7 +331,7 @@ Partial Public Class PermissionManager
                     IsErrorFreeStatus = False
                     If ErrorDescription.Contains(Err.Description) = False Then ErrorDescription.Add(Err.Description)
                     NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveDirectoryAllAccounts")
-                    js = True
+                    blnRecheckInheritance = True
                 End Try
             Next
 
@@ -350,20 +350,20 @@ Partial Public Class PermissionManager
                         If xTtaJZ.FileSystemRights = FileSystemRights.Synchronize Then
                             NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                             nffyr.RemoveAccessRuleAll(NMCrl)
-                            js = True
+                            blnRecheckInheritance = True
                         End If
                     End If
                 Next
                 setDirectoryController(nffyr, objDirInfo)
             End If
-            If js = True Then
+            If blnRecheckInheritance = True Then
                 CheckandAllowInheritance(strDirPath, jiv91Z)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
             If ErrorDescription.Contains(Err.Description) = False Then ErrorDescription.Add(Err.Description)
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveDirectoryAllAccounts")
-            js = True
+            blnRecheckInheritance = True
         End Try
     End Sub
 

@@ -222,9 +222,9 @@ Partial Public Class PermissionManager
             ' into nffyr.
             nffyr = Directory.GetAccessControl(path, AccessControlSections.Access)
 
-            ' js is reset on every call. It records whether any account's write failed during this
+            ' blnRecheckInheritance is reset on every call. It records whether any account's write failed during this
             ' call.
-            js = False
+            blnRecheckInheritance = False
 
             For Each VALUE In SelectedAccounts
                 TempDir = VALUE.Trim()
@@ -263,7 +263,7 @@ Partial Public Class PermissionManager
                         Dim numm As Integer
                         numm = Err.Number
                         mGlob.WriteToLog(numm, "Unable to Replace the Selected Account: " & TempDir & " from the Directory " & path & " permission list", "DataCom-Permission Manager", "ReplaceAccountswithSelectedPermissionsfromDirectory")
-                        js = True
+                        blnRecheckInheritance = True
                     End Try
 
                 Else
@@ -279,8 +279,8 @@ Partial Public Class PermissionManager
 
             ' GetCacls runs once, after every account has been tried, and only when at least one
             ' ACL write failed in the inner catch. An account whose SID lookup returned empty does
-            ' not set js.
-            If js Then
+            ' not set blnRecheckInheritance.
+            If blnRecheckInheritance Then
                 CheckandAllowInheritance(path, jiv91Z)
             End If
 
@@ -289,9 +289,9 @@ Partial Public Class PermissionManager
             If Not ErrorDescription.Contains(Err.Description) Then ErrorDescription.Add(Err.Description)
 
             mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "ReplaceAccountswithSelectedPermissionsfromDirectory")
-            ' js is set here too, but Exit Sub skips the GetCacls step, so the value only remains
+            ' blnRecheckInheritance is set here too, but Exit Sub skips the GetCacls step, so the value only remains
             ' in the field.
-            js = True
+            blnRecheckInheritance = True
             Exit Sub
         End Try
     End Sub
@@ -318,7 +318,7 @@ Partial Public Class PermissionManager
 
             IGQCrZ = File.GetAccessControl(path, AccessControlSections.Access)
 
-            js = False
+            blnRecheckInheritance = False
 
             For Each VALUE In SelectedAccounts
 
@@ -357,7 +357,7 @@ Partial Public Class PermissionManager
                         Dim numm As Integer
                         numm = Err.Number
                         mGlob.WriteToLog(numm, "Unable to Replace the Selected Account: " & TempDir & " from the File " & path & " permission list", "DataCom-Permission Manager", "ReplaceAccountwithSelectedPermissionsfromFile")
-                        js = True
+                        blnRecheckInheritance = True
                     End Try
 
                 Else
@@ -370,7 +370,7 @@ Partial Public Class PermissionManager
 
                 End If
             Next
-            If js Then
+            If blnRecheckInheritance Then
                 CheckandAllowInheritance(path, jiv91Z)
             End If
 
@@ -378,7 +378,7 @@ Partial Public Class PermissionManager
             IsErrorFreeStatus = False
             If Not ErrorDescription.Contains(Err.Description) Then ErrorDescription.Add(Err.Description)
             mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "ReplaceAccountwithSelectedPermissionsfromFile")
-            js = True
+            blnRecheckInheritance = True
 
             Exit Sub
         End Try

@@ -82,7 +82,7 @@ Partial Public Class PermissionManager
             ks = CollectSelectedPermission()
             ' Only the access rules are read here, not owner or audit data.
             IGQCrZ = File.GetAccessControl(FileName, AccessControlSections.Access)
-            js = False
+            blnRecheckInheritance = False
             ' This is captured before any change. jiv91Z is True when the object still inherits
             ' rules from its parent, and this original state is what gets passed on after the
             ' save.
@@ -109,18 +109,18 @@ Partial Public Class PermissionManager
                                 ' the Write bits.
                                 _Rule3 = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                                 IGQCrZ.RemoveAccessRule(_Rule3)
-                                js = True
+                                blnRecheckInheritance = True
                             End If
                         ElseIf SelectedAceTypelist.Contains("Deny") Then
                             If xTtaJZ.AccessControlType = AccessControlType.Deny Then
                                 _Rule3 = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                                 IGQCrZ.RemoveAccessRule(_Rule3)
-                                js = True
+                                blnRecheckInheritance = True
                             End If
                         ElseIf SelectedAceTypelist.Contains("Both") Then
                             _Rule3 = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                             IGQCrZ.RemoveAccessRule(_Rule3)
-                            js = True
+                            blnRecheckInheritance = True
                         End If
                     End If
                 Catch ex As Exception
@@ -129,9 +129,9 @@ Partial Public Class PermissionManager
                         ErrorDescription.Add(Err.Description)
                     End If
                     WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveFileOrphandAccounts")
-                    ' A failed entry still sets js, so the inheritance step below runs even when
+                    ' A failed entry still sets blnRecheckInheritance, so the inheritance step below runs even when
                     ' nothing was removed.
-                    js = True
+                    blnRecheckInheritance = True
                 End Try
             Next
             setFilecontroller(IGQCrZ, MyFile)
@@ -147,13 +147,13 @@ Partial Public Class PermissionManager
                     If xTtaJZ.IsInherited = False And xTtaJZ.FileSystemRights = FileSystemRights.Synchronize Then
                         _Rule3 = New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                         IGQCrZ.RemoveAccessRule(_Rule3)
-                        js = True
+                        blnRecheckInheritance = True
                     End If
                 Next
                 setFilecontroller(IGQCrZ, MyFile)
             End If
             ' The call is skipped only when no entry matched and no error occurred.
-            If js Then
+            If blnRecheckInheritance Then
                 CheckandAllowInheritance(FileName, jiv91Z)
             End If
         Catch ex As Exception
@@ -162,7 +162,7 @@ Partial Public Class PermissionManager
                 ErrorDescription.Add(Err.Description)
             End If
             WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveFileOrphandAccounts")
-            js = True
+            blnRecheckInheritance = True
         End Try
     End Sub
     Private Sub TraverseRemoveFileOrphandAccountswithApplySubDir(ByVal strSharedfolders As String)
@@ -271,7 +271,7 @@ Partial Public Class PermissionManager
             MybyDirectoryrules = New DirectoryInfo(path)
             ks = CollectSelectedPermission()
             nffyr = Directory.GetAccessControl(path, AccessControlSections.Access)
-            js = False
+            blnRecheckInheritance = False
             If nffyr.AreAccessRulesProtected Then
                 jiv91Z = False
             Else
@@ -289,18 +289,18 @@ Partial Public Class PermissionManager
                             ' ReadAndExecute but leaves one with Modify untouched.
                             NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                             nffyr.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
-                            js = True
+                            blnRecheckInheritance = True
                         ElseIf SelectedAceTypelist.Contains("Allow") Then
                             If xTtaJZ.AccessControlType = AccessControlType.Allow Then
                                 NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                                 nffyr.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
-                                js = True
+                                blnRecheckInheritance = True
                             End If
                         ElseIf SelectedAceTypelist.Contains("Deny") Then
                             If xTtaJZ.AccessControlType = AccessControlType.Deny Then
                                 NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                                 nffyr.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
-                                js = True
+                                blnRecheckInheritance = True
                             End If
                         End If
                     End If
@@ -310,13 +310,13 @@ Partial Public Class PermissionManager
                         ErrorDescription.Add(Err.Description)
                     End If
                     WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveDirectoryOrphandAccountswithExactMatch")
-                    js = True
+                    blnRecheckInheritance = True
                 End Try
             Next
             ' The save happens even when nothing changed or some entries failed.
             setDirectoryController(nffyr, MybyDirectoryrules)
 
-            If js Then
+            If blnRecheckInheritance Then
                 CheckandAllowInheritance(path, jiv91Z)
             End If
         Catch ex As Exception
@@ -325,7 +325,7 @@ Partial Public Class PermissionManager
                 ErrorDescription.Add(Err.Description)
             End If
             WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveDirectoryOrphandAccountswithExactMatch")
-            js = True
+            blnRecheckInheritance = True
         End Try
     End Sub
     ''' <summary>
@@ -386,7 +386,7 @@ Partial Public Class PermissionManager
             Dim MyFile As New System.IO.FileInfo(FileName)
             ks = CollectSelectedPermission()
             IGQCrZ = File.GetAccessControl(FileName, AccessControlSections.Access)
-            js = False
+            blnRecheckInheritance = False
             If IGQCrZ.AreAccessRulesProtected Then
                 jiv91Z = False
             Else
@@ -398,18 +398,18 @@ Partial Public Class PermissionManager
                         If SelectedAceTypelist.Contains("Both") Then
                             NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                             IGQCrZ.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
-                            js = True
+                            blnRecheckInheritance = True
                         ElseIf SelectedAceTypelist.Contains("Allow") Then
                             If xTtaJZ.AccessControlType = AccessControlType.Allow Then
                                 NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                                 IGQCrZ.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
-                                js = True
+                                blnRecheckInheritance = True
                             End If
                         ElseIf SelectedAceTypelist.Contains("Deny") Then
                             If xTtaJZ.AccessControlType = AccessControlType.Deny Then
                                 NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                                 IGQCrZ.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
-                                js = True
+                                blnRecheckInheritance = True
                             End If
                         End If
                     End If
@@ -419,13 +419,13 @@ Partial Public Class PermissionManager
                         ErrorDescription.Add(Err.Description)
                     End If
                     WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveFileOrphandAccountswithExactMatch")
-                    js = True
+                    blnRecheckInheritance = True
                 End Try
             Next
             ' There is no Synchronize cleanup here, because exact removal drops whole entries and
             ' leaves no remainder of rights behind.
             setFilecontroller(IGQCrZ, MyFile)
-            If js Then
+            If blnRecheckInheritance Then
                 CheckandAllowInheritance(FileName, jiv91Z)
             End If
         Catch ex As Exception
@@ -434,7 +434,7 @@ Partial Public Class PermissionManager
                 ErrorDescription.Add(Err.Description)
             End If
             WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveFileOrphandAccountswithExactMatch")
-            js = True
+            blnRecheckInheritance = True
         End Try
     End Sub
     Private Sub RemoveFileOrphandAccountswithApplySubFileswithExactMatch(ByVal strSharedfolders As String)
