@@ -397,9 +397,9 @@ ErrorHandler:
 
             'Check whether this path already in the inheritance preseved to preserve the while setting permission
             If nffyr.AreAccessRulesProtected = True Then
-                jiv91Z = False
+                blnInheritanceEnabled = False
             Else
-                jiv91Z = True
+                blnInheritanceEnabled = True
             End If
 
             'Setting the status while changing the permission of the directory path
@@ -421,7 +421,7 @@ ErrorHandler:
             If IslocalDrive Then 'Checking the selected path is LOCAL or NETWORK, if it is a local then skip the share based security settings
             Else
                 'Checking whether their is any permission change for the share permission while modifying the permission of the folder
-                CheckandAllowInheritance(strPath, jiv91Z)
+                CheckandAllowInheritance(strPath, blnInheritanceEnabled)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -441,9 +441,9 @@ ErrorHandler:
             IGQCrZ = File.GetAccessControl(strPath, AccessControlSections.Access)
             'Check whether this path already in the inheritance preseved to preserve the while setting permission
             If IGQCrZ.AreAccessRulesProtected = True Then
-                jiv91Z = False
+                blnInheritanceEnabled = False
             Else
-                jiv91Z = True
+                blnInheritanceEnabled = True
             End If
             'Setting the status while changing the permission of the file path
             SetStausTextnew(strPath, SelectedAccountname, "Updating the permissions...", String.Empty)
@@ -462,7 +462,7 @@ ErrorHandler:
             If IslocalDrive Then 'Checking the selected path is LOCAL or NETWORK, if it is a local then skip the share based security settings
             Else
                 'Checking whether their is any permission change for the share permission while modifying the permission of the folder
-                CheckandAllowInheritance(strPath, jiv91Z)
+                CheckandAllowInheritance(strPath, blnInheritanceEnabled)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -526,9 +526,9 @@ ErrorHandler:
             fpE = New DirectoryInfo(SharedFolder) ' Colleting the selected path to assign the permission
             nffyr = Directory.GetAccessControl(SharedFolder, AccessControlSections.Access) ' Reading the current permission level
             If nffyr.AreAccessRulesProtected = True Then 'Checking whether this path already in the inheritance preseved to preserve the while setting permission
-                jiv91Z = False
+                blnInheritanceEnabled = False
             Else
-                jiv91Z = True
+                blnInheritanceEnabled = True
             End If
             For Each store In SelectedAccounts
                 ku = store.Trim
@@ -562,7 +562,7 @@ ErrorHandler:
             If IslocalDrive Then 'Checking the selected path is LOCAL or NETWORK, if it is a local then skip the share based security settings
             Else
                 'Checking whether their is any permission change for the share permission while modifying the permission of the folder
-                CheckandAllowInheritance(SharedFolder, jiv91Z)
+                CheckandAllowInheritance(SharedFolder, blnInheritanceEnabled)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False

@@ -15,7 +15,7 @@ Partial Public Class PermissionManager
     ''' False when the access rules were already protected, True otherwise. It is captured before
     ''' any change and passed to op.
     ''' </summary>
-    Private jiv91Z As Boolean
+    Private blnInheritanceEnabled As Boolean
     Private nffyr As DirectorySecurity
     Private IGQCrZ As FileSecurity
     Private xTtaJZ As FileSystemAccessRule
@@ -41,9 +41,9 @@ Partial Public Class PermissionManager
             nffyr = System.IO.Directory.GetAccessControl(path, AccessControlSections.Access)
             blnRecheckInheritance = False
             If nffyr.AreAccessRulesProtected = True Then
-                jiv91Z = False
+                blnInheritanceEnabled = False
             Else
-                jiv91Z = True
+                blnInheritanceEnabled = True
             End If
             For Each account As String In SelectedAccounts
                 ' An empty result means the account could not be resolved. It is reported and
@@ -118,7 +118,7 @@ Partial Public Class PermissionManager
                 setDirectoryController(nffyr, dirInfo)
             End If
             If blnRecheckInheritance = True Then
-                CheckandAllowInheritance(path, jiv91Z)
+                CheckandAllowInheritance(path, blnInheritanceEnabled)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -200,9 +200,9 @@ Partial Public Class PermissionManager
             IGQCrZ = System.IO.File.GetAccessControl(path, AccessControlSections.Access)
             blnRecheckInheritance = False
             If IGQCrZ.AreAccessRulesProtected = True Then
-                jiv91Z = False
+                blnInheritanceEnabled = False
             Else
-                jiv91Z = True
+                blnInheritanceEnabled = True
             End If
             For Each account As String In SelectedAccounts
                 cRFmT = GetSidValue(account, path)
@@ -259,7 +259,7 @@ Partial Public Class PermissionManager
                 setFilecontroller(IGQCrZ, fileInfo)
             End If
             If blnRecheckInheritance = True Then
-                CheckandAllowInheritance(path, jiv91Z)
+                CheckandAllowInheritance(path, blnInheritanceEnabled)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -451,9 +451,9 @@ Partial Public Class PermissionManager
             nffyr = System.IO.Directory.GetAccessControl(path, AccessControlSections.Access)
             blnRecheckInheritance = False
             If nffyr.AreAccessRulesProtected = True Then
-                jiv91Z = False
+                blnInheritanceEnabled = False
             Else
-                jiv91Z = True
+                blnInheritanceEnabled = True
             End If
             For Each account In SelectedAccounts
                 cRFmT = GetSidValue(account, path)
@@ -506,7 +506,7 @@ Partial Public Class PermissionManager
             Next
             setDirectoryController(nffyr, dirInfo)
             If blnRecheckInheritance = True Then
-                CheckandAllowInheritance(path, jiv91Z)
+                CheckandAllowInheritance(path, blnInheritanceEnabled)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False

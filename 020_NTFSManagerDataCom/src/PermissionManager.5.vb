@@ -79,9 +79,9 @@ Partial Public Class PermissionManager
 
             blnRecheckInheritance = False
             If IGQCrZ.AreAccessRulesProtected Then
-                jiv91Z = False
+                blnInheritanceEnabled = False
             Else
-                jiv91Z = True
+                blnInheritanceEnabled = True
             End If
 
             'Get Current User or Group SID Value
@@ -118,7 +118,7 @@ Partial Public Class PermissionManager
             setFilecontroller(IGQCrZ, ffileInfo)
 
             If blnRecheckInheritance = True Then
-                CheckandAllowInheritance(filePath, jiv91Z)
+                CheckandAllowInheritance(filePath, blnInheritanceEnabled)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -139,9 +139,9 @@ Partial Public Class PermissionManager
 
             blnRecheckInheritance = False
             If nffyr.AreAccessRulesProtected Then
-                jiv91Z = False
+                blnInheritanceEnabled = False
             Else
-                jiv91Z = True
+                blnInheritanceEnabled = True
             End If
             For Each xTtaJZ In nffyr.GetAccessRules(True, False, GetType(SecurityIdentifier))
                 Try
@@ -172,7 +172,7 @@ Partial Public Class PermissionManager
             setDirectoryController(nffyr, objDirInfo)
 
             If blnRecheckInheritance = True Then
-                CheckandAllowInheritance(strDirPath, jiv91Z)
+                CheckandAllowInheritance(strDirPath, blnInheritanceEnabled)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -247,9 +247,9 @@ Partial Public Class PermissionManager
             IGQCrZ = File.GetAccessControl(filePath, AccessControlSections.Access)
             blnRecheckInheritance = False
             If IGQCrZ.AreAccessRulesProtected Then
-                jiv91Z = False
+                blnInheritanceEnabled = False
             Else
-                jiv91Z = True
+                blnInheritanceEnabled = True
             End If
             For Each xTtaJZ In IGQCrZ.GetAccessRules(True, False, GetType(SecurityIdentifier))
                 Try
@@ -274,7 +274,7 @@ Partial Public Class PermissionManager
             setFilecontroller(IGQCrZ, ffileInfo)
 
             If blnRecheckInheritance = True Then
-                CheckandAllowInheritance(filePath, jiv91Z)
+                CheckandAllowInheritance(filePath, blnInheritanceEnabled)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -298,9 +298,9 @@ Partial Public Class PermissionManager
 
             blnRecheckInheritance = False
             If nffyr.AreAccessRulesProtected Then
-                jiv91Z = False
+                blnInheritanceEnabled = False
             Else
-                jiv91Z = True
+                blnInheritanceEnabled = True
             End If
             For Each xTtaJZ In nffyr.GetAccessRules(True, False, GetType(SecurityIdentifier))
                 Try
@@ -357,7 +357,7 @@ Partial Public Class PermissionManager
                 setDirectoryController(nffyr, objDirInfo)
             End If
             If blnRecheckInheritance = True Then
-                CheckandAllowInheritance(strDirPath, jiv91Z)
+                CheckandAllowInheritance(strDirPath, blnInheritanceEnabled)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False

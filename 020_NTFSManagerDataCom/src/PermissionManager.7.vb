@@ -281,7 +281,7 @@ Partial Public Class PermissionManager
             ' ACL write failed in the inner catch. An account whose SID lookup returned empty does
             ' not set blnRecheckInheritance.
             If blnRecheckInheritance Then
-                CheckandAllowInheritance(path, jiv91Z)
+                CheckandAllowInheritance(path, blnInheritanceEnabled)
             End If
 
         Catch ex As Exception
@@ -371,7 +371,7 @@ Partial Public Class PermissionManager
                 End If
             Next
             If blnRecheckInheritance Then
-                CheckandAllowInheritance(path, jiv91Z)
+                CheckandAllowInheritance(path, blnInheritanceEnabled)
             End If
 
         Catch ex As Exception

@@ -83,13 +83,13 @@ Partial Public Class PermissionManager
             ' Only the access rules are read here, not owner or audit data.
             IGQCrZ = File.GetAccessControl(FileName, AccessControlSections.Access)
             blnRecheckInheritance = False
-            ' This is captured before any change. jiv91Z is True when the object still inherits
+            ' This is captured before any change. blnInheritanceEnabled is True when the object still inherits
             ' rules from its parent, and this original state is what gets passed on after the
             ' save.
             If IGQCrZ.AreAccessRulesProtected Then
-                jiv91Z = False
+                blnInheritanceEnabled = False
             Else
-                jiv91Z = True
+                blnInheritanceEnabled = True
             End If
             ' Only explicit rules are read. Identities come back as SecurityIdentifier, so entries
             ' of deleted accounts, which cannot be translated to account names, still load.
@@ -154,7 +154,7 @@ Partial Public Class PermissionManager
             End If
             ' The call is skipped only when no entry matched and no error occurred.
             If blnRecheckInheritance Then
-                CheckandAllowInheritance(FileName, jiv91Z)
+                CheckandAllowInheritance(FileName, blnInheritanceEnabled)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -273,9 +273,9 @@ Partial Public Class PermissionManager
             nffyr = Directory.GetAccessControl(path, AccessControlSections.Access)
             blnRecheckInheritance = False
             If nffyr.AreAccessRulesProtected Then
-                jiv91Z = False
+                blnInheritanceEnabled = False
             Else
-                jiv91Z = True
+                blnInheritanceEnabled = True
             End If
             For Each xTtaJZ In nffyr.GetAccessRules(True, False, GetType(SecurityIdentifier))
                 Try
@@ -317,7 +317,7 @@ Partial Public Class PermissionManager
             setDirectoryController(nffyr, MybyDirectoryrules)
 
             If blnRecheckInheritance Then
-                CheckandAllowInheritance(path, jiv91Z)
+                CheckandAllowInheritance(path, blnInheritanceEnabled)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -388,9 +388,9 @@ Partial Public Class PermissionManager
             IGQCrZ = File.GetAccessControl(FileName, AccessControlSections.Access)
             blnRecheckInheritance = False
             If IGQCrZ.AreAccessRulesProtected Then
-                jiv91Z = False
+                blnInheritanceEnabled = False
             Else
-                jiv91Z = True
+                blnInheritanceEnabled = True
             End If
             For Each xTtaJZ In IGQCrZ.GetAccessRules(True, False, GetType(SecurityIdentifier))
                 Try
@@ -426,7 +426,7 @@ Partial Public Class PermissionManager
             ' leaves no remainder of rights behind.
             setFilecontroller(IGQCrZ, MyFile)
             If blnRecheckInheritance Then
-                CheckandAllowInheritance(FileName, jiv91Z)
+                CheckandAllowInheritance(FileName, blnInheritanceEnabled)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
