@@ -127,13 +127,13 @@ Partial Public Class PermissionManager
             For Each lstr_keys As String In SharedFolderList
                 SetStausTextnew(lstr_keys, String.Empty, "Copying inheritance from this object's parent...", String.Empty)
                 If Directory.Exists(lstr_keys) Then 'checks to find whether the selected path is folder
-                    nffyr = Directory.GetAccessControl(lstr_keys, AccessControlSections.Access) 'reads the current permission of the selected folder
-                    If nffyr.AreAccessRulesProtected = False Then  ' checks whether the Inheritance is enabled
+                    currentFolderAcl = Directory.GetAccessControl(lstr_keys, AccessControlSections.Access) 'reads the current permission of the selected folder
+                    If currentFolderAcl.AreAccessRulesProtected = False Then  ' checks whether the Inheritance is enabled
                         ' With True, True the object stops inheriting, and the rules it
                         ' inherited are kept as explicit copies. Removing them would need
                         ' False as the second argument.
-                        nffyr.SetAccessRuleProtection(True, True)  'Protect the rules and keep a copy of the inherited ones
-                        Directory.SetAccessControl(lstr_keys, nffyr) 'Set the permission with the modified inheritance flag 
+                        currentFolderAcl.SetAccessRuleProtection(True, True)  'Protect the rules and keep a copy of the inherited ones
+                        Directory.SetAccessControl(lstr_keys, currentFolderAcl) 'Set the permission with the modified inheritance flag 
                         ' The descriptor is read again after the write so that ordering is
                         ' checked on what was actually stored, not on the in-memory copy.
                         ko = Directory.GetAccessControl(lstr_keys, AccessControlSections.Access)
@@ -150,14 +150,14 @@ Partial Public Class PermissionManager
                         Continue For
                     End If
                 Else
-                    IGQCrZ = File.GetAccessControl(lstr_keys, AccessControlSections.Access) 'Reads the current permission
-                    If IGQCrZ.AreAccessRulesProtected = False Then 'checks whether the Inheritance is enabled
-                        IGQCrZ.SetAccessRuleProtection(True, True) 'Protect the rules and keep a copy of the inherited ones
-                        File.SetAccessControl(lstr_keys, IGQCrZ) 'Set the permission with the modified inheritance flag
-                        IGQCrZ = File.GetAccessControl(lstr_keys, AccessControlSections.Access)
-                        If Not IGQCrZ.AreAccessRulesCanonical = True Then
-                            CanonicalizeDacl(IGQCrZ)
-                            File.SetAccessControl(lstr_keys, IGQCrZ)
+                    currentFileAcl = File.GetAccessControl(lstr_keys, AccessControlSections.Access) 'Reads the current permission
+                    If currentFileAcl.AreAccessRulesProtected = False Then 'checks whether the Inheritance is enabled
+                        currentFileAcl.SetAccessRuleProtection(True, True) 'Protect the rules and keep a copy of the inherited ones
+                        File.SetAccessControl(lstr_keys, currentFileAcl) 'Set the permission with the modified inheritance flag
+                        currentFileAcl = File.GetAccessControl(lstr_keys, AccessControlSections.Access)
+                        If Not currentFileAcl.AreAccessRulesCanonical = True Then
+                            CanonicalizeDacl(currentFileAcl)
+                            File.SetAccessControl(lstr_keys, currentFileAcl)
                         End If
                     Else
                         IsErrorFreeStatus = False
@@ -393,10 +393,10 @@ ErrorHandler:
             'Collecting the Directory path to modify the properties
             fpE = New DirectoryInfo(strPath)
             'Reading the current permission level
-            nffyr = Directory.GetAccessControl(strPath, AccessControlSections.Access)
+            currentFolderAcl = Directory.GetAccessControl(strPath, AccessControlSections.Access)
 
             'Check whether this path already in the inheritance preseved to preserve the while setting permission
-            If nffyr.AreAccessRulesProtected = True Then
+            If currentFolderAcl.AreAccessRulesProtected = True Then
                 blnInheritanceEnabled = False
             Else
                 blnInheritanceEnabled = True
@@ -411,10 +411,10 @@ ErrorHandler:
                 Dim newAccessRule As FileSystemAccessRule = New FileSystemAccessRule(New SecurityIdentifier(cRFmT), CType(2032127, FileSystemRights), CType(Inheritenceflag, InheritanceFlags), CType(Propagationflag, PropagationFlags), CType(NTFSSecurityManagementSuiteCommon.mGlob.shareEnum.Shares(MultiIndex).AccessType, AccessControlType))
                 ' The same SID is removed once for each selected index, each time with that
                 ' index's access type.
-                nffyr.RemoveAccessRule(newAccessRule)
+                currentFolderAcl.RemoveAccessRule(newAccessRule)
                 ' The descriptor is written after every removal. If a later removal fails, the
                 ' earlier ones stay applied.
-                fpE.SetAccessControl(nffyr)
+                fpE.SetAccessControl(currentFolderAcl)
             Next MultiIndex
             ' Local paths have no host share to consult, so only network paths reach the share
             ' inheritance step.
@@ -438,9 +438,9 @@ ErrorHandler:
             'Collecting the file path to modify the properties
             kp = New FileInfo(strPath)
             'Reading the current permission level
-            IGQCrZ = File.GetAccessControl(strPath, AccessControlSections.Access)
+            currentFileAcl = File.GetAccessControl(strPath, AccessControlSections.Access)
             'Check whether this path already in the inheritance preseved to preserve the while setting permission
-            If IGQCrZ.AreAccessRulesProtected = True Then
+            If currentFileAcl.AreAccessRulesProtected = True Then
                 blnInheritanceEnabled = False
             Else
                 blnInheritanceEnabled = True
@@ -454,10 +454,10 @@ ErrorHandler:
                 Dim newAccessRule As FileSystemAccessRule = New FileSystemAccessRule(New SecurityIdentifier(cRFmT), CType(2032127, FileSystemRights), CType(Inheritenceflag, InheritanceFlags), CType(Propagationflag, PropagationFlags), CType(NTFSSecurityManagementSuiteCommon.mGlob.shareEnum.Shares(MultiIndex).AccessType, AccessControlType))
                 ' The same SID is removed once for each selected index, each time with that
                 ' index's access type.
-                IGQCrZ.RemoveAccessRule(newAccessRule)
+                currentFileAcl.RemoveAccessRule(newAccessRule)
                 ' The descriptor is written after every removal. If a later removal fails, the
                 ' earlier ones stay applied.
-                kp.SetAccessControl(IGQCrZ)
+                kp.SetAccessControl(currentFileAcl)
             Next MultiIndex
             If IslocalDrive Then 'Checking the selected path is LOCAL or NETWORK, if it is a local then skip the share based security settings
             Else
@@ -524,8 +524,8 @@ ErrorHandler:
         Dim Accessrule As FileSystemAccessRule
         Try
             fpE = New DirectoryInfo(SharedFolder) ' Colleting the selected path to assign the permission
-            nffyr = Directory.GetAccessControl(SharedFolder, AccessControlSections.Access) ' Reading the current permission level
-            If nffyr.AreAccessRulesProtected = True Then 'Checking whether this path already in the inheritance preseved to preserve the while setting permission
+            currentFolderAcl = Directory.GetAccessControl(SharedFolder, AccessControlSections.Access) ' Reading the current permission level
+            If currentFolderAcl.AreAccessRulesProtected = True Then 'Checking whether this path already in the inheritance preseved to preserve the while setting permission
                 blnInheritanceEnabled = False
             Else
                 blnInheritanceEnabled = True
@@ -549,7 +549,7 @@ ErrorHandler:
                     Accessrule = New FileSystemAccessRule(New SecurityIdentifier(cRFmT), FileSystemRights.ReadAndExecute, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.None, AccessControlType.Allow)
                     ' Rules collect in the in-memory descriptor. Nothing is written to disk
                     ' until the call after the loop.
-                    nffyr.AddAccessRule(Accessrule)
+                    currentFolderAcl.AddAccessRule(Accessrule)
                 Else
                     IsErrorFreeStatus = False
                     If Not ErrorDescription.Contains(CStr("Unable to add the account " & """" & ku & """" & " to the directory " & """" & SharedFolder & """" & " permission list.")) Then
@@ -558,7 +558,7 @@ ErrorHandler:
                     WriteToLog(Err.Number, CStr("Unable to add the account " & """" & ku & """" & " to the directory " & """" & SharedFolder & """" & " permission list."), "DataCom-Permission Manager", "AddSelectedModifierAccountsforDir")
                 End If
             Next
-            setDirectoryController(nffyr, fpE) 'Calling setDirectoryController() to set the permission
+            setDirectoryController(currentFolderAcl, fpE) 'Calling setDirectoryController() to set the permission
             If IslocalDrive Then 'Checking the selected path is LOCAL or NETWORK, if it is a local then skip the share based security settings
             Else
                 'Checking whether their is any permission change for the share permission while modifying the permission of the folder

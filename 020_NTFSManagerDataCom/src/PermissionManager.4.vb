@@ -16,8 +16,8 @@ Partial Public Class PermissionManager
     ''' any change and passed to op.
     ''' </summary>
     Private blnInheritanceEnabled As Boolean
-    Private nffyr As DirectorySecurity
-    Private IGQCrZ As FileSecurity
+    Private currentFolderAcl As DirectorySecurity
+    Private currentFileAcl As FileSecurity
     Private xTtaJZ As FileSystemAccessRule
     Private ks As FileSystemRights
     Private NMCrl As FileSystemAccessRule
@@ -38,9 +38,9 @@ Partial Public Class PermissionManager
             ks = CollectSelectedPermission()
             ' Only the Access section is read, so owner and audit entries are never part of what
             ' gets written back.
-            nffyr = System.IO.Directory.GetAccessControl(path, AccessControlSections.Access)
+            currentFolderAcl = System.IO.Directory.GetAccessControl(path, AccessControlSections.Access)
             blnRecheckInheritance = False
-            If nffyr.AreAccessRulesProtected = True Then
+            If currentFolderAcl.AreAccessRulesProtected = True Then
                 blnInheritanceEnabled = False
             Else
                 blnInheritanceEnabled = True
@@ -52,7 +52,7 @@ Partial Public Class PermissionManager
                 If Not cRFmT = String.Empty Then
                     ' Explicit rules only, with identities given as SIDs, so they can be compared
                     ' with the SID string from GetSidValue.
-                    For Each xTtaJZ In nffyr.GetAccessRules(True, False, GetType(SecurityIdentifier))
+                    For Each xTtaJZ In currentFolderAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                         Try
                             ' The SID match ignores case.
                             If xTtaJZ.IsInherited = False And String.Equals(cRFmT, xTtaJZ.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) Then
@@ -65,7 +65,7 @@ Partial Public Class PermissionManager
                                         ' only the bits in ks, leaving the rule's other rights in
                                         ' place.
                                         Dim xTtaJZ1 As New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                                        nffyr.RemoveAccessRule(xTtaJZ1)
+                                        currentFolderAcl.RemoveAccessRule(xTtaJZ1)
                                         blnRecheckInheritance = True
                                         ' In the Allow and Deny modes only the first matching rule
                                         ' per account is changed.
@@ -74,7 +74,7 @@ Partial Public Class PermissionManager
                                 ElseIf (SelectedAceTypelist.Contains("Deny")) Then
                                     If xTtaJZ.AccessControlType = AccessControlType.Deny Then
                                         Dim xTtaJZ1 As New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                                        nffyr.RemoveAccessRule(xTtaJZ1)
+                                        currentFolderAcl.RemoveAccessRule(xTtaJZ1)
                                         blnRecheckInheritance = True
                                         Exit For
                                     End If
@@ -82,7 +82,7 @@ Partial Public Class PermissionManager
                                     ' The Both mode does not exit early, so every explicit rule of
                                     ' the account is trimmed, Allow and Deny alike.
                                     Dim xTtaJZ1 As New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                                    nffyr.RemoveAccessRule(xTtaJZ1)
+                                    currentFolderAcl.RemoveAccessRule(xTtaJZ1)
                                     blnRecheckInheritance = True
                                 End If
                             End If
@@ -102,20 +102,20 @@ Partial Public Class PermissionManager
                     blnRecheckInheritance = True
                 End If
             Next
-            setDirectoryController(nffyr, dirInfo)
+            setDirectoryController(currentFolderAcl, dirInfo)
             ' Removing rights from an Allow rule can leave an explicit rule whose only right is
             ' Synchronize. Rules left holding exactly Synchronize are dropped in this second pass.
             If SelectedAceTypelist.Contains("Both") = True Or SelectedAceTypelist.Contains("Allow") = True Then
                 ' Read again so this pass sees the descriptor as it is after TcXM2Z.
-                nffyr = System.IO.Directory.GetAccessControl(path, AccessControlSections.Access)
-                For Each xTtaJZ In nffyr.GetAccessRules(True, False, GetType(SecurityIdentifier))
+                currentFolderAcl = System.IO.Directory.GetAccessControl(path, AccessControlSections.Access)
+                For Each xTtaJZ In currentFolderAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                     If xTtaJZ.IsInherited = False And xTtaJZ.FileSystemRights = FileSystemRights.Synchronize Then
                         Dim xTtaJZ1 As New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                        nffyr.RemoveAccessRuleAll(xTtaJZ1)
+                        currentFolderAcl.RemoveAccessRuleAll(xTtaJZ1)
                         blnRecheckInheritance = True
                     End If
                 Next
-                setDirectoryController(nffyr, dirInfo)
+                setDirectoryController(currentFolderAcl, dirInfo)
             End If
             If blnRecheckInheritance = True Then
                 CheckandAllowInheritance(path, blnInheritanceEnabled)
@@ -197,9 +197,9 @@ Partial Public Class PermissionManager
         Try
             Dim fileInfo As FileInfo = New FileInfo(path)
             ks = CollectSelectedPermission()
-            IGQCrZ = System.IO.File.GetAccessControl(path, AccessControlSections.Access)
+            currentFileAcl = System.IO.File.GetAccessControl(path, AccessControlSections.Access)
             blnRecheckInheritance = False
-            If IGQCrZ.AreAccessRulesProtected = True Then
+            If currentFileAcl.AreAccessRulesProtected = True Then
                 blnInheritanceEnabled = False
             Else
                 blnInheritanceEnabled = True
@@ -207,26 +207,26 @@ Partial Public Class PermissionManager
             For Each account As String In SelectedAccounts
                 cRFmT = GetSidValue(account, path)
                 If Not cRFmT = String.Empty Then
-                    For Each xTtaJZ In IGQCrZ.GetAccessRules(True, False, GetType(SecurityIdentifier))
+                    For Each xTtaJZ In currentFileAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                         Try
                             If xTtaJZ.IsInherited = False And String.Equals(cRFmT, xTtaJZ.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) Then
                                 If (SelectedAceTypelist.Contains("Allow")) Then
                                     If xTtaJZ.AccessControlType = AccessControlType.Allow Then
                                         Dim xTtaJZ1 As New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                                        IGQCrZ.RemoveAccessRule(xTtaJZ1)
+                                        currentFileAcl.RemoveAccessRule(xTtaJZ1)
                                         blnRecheckInheritance = True
                                         Exit For
                                     End If
                                 ElseIf (SelectedAceTypelist.Contains("Deny")) Then
                                     If xTtaJZ.AccessControlType = AccessControlType.Deny Then
                                         Dim xTtaJZ1 As New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                                        IGQCrZ.RemoveAccessRule(xTtaJZ1)
+                                        currentFileAcl.RemoveAccessRule(xTtaJZ1)
                                         blnRecheckInheritance = True
                                         Exit For
                                     End If
                                 ElseIf (SelectedAceTypelist.Contains("Both")) Then
                                     Dim xTtaJZ1 As New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                                    IGQCrZ.RemoveAccessRule(xTtaJZ1)
+                                    currentFileAcl.RemoveAccessRule(xTtaJZ1)
                                     blnRecheckInheritance = True
                                 End If
                             End If
@@ -246,17 +246,17 @@ Partial Public Class PermissionManager
                     blnRecheckInheritance = True
                 End If
             Next
-            setFilecontroller(IGQCrZ, fileInfo)
+            setFilecontroller(currentFileAcl, fileInfo)
             If SelectedAceTypelist.Contains("Both") = True Or SelectedAceTypelist.Contains("Allow") = True Then
-                IGQCrZ = System.IO.File.GetAccessControl(path, AccessControlSections.Access)
-                For Each xTtaJZ In IGQCrZ.GetAccessRules(True, False, GetType(SecurityIdentifier))
+                currentFileAcl = System.IO.File.GetAccessControl(path, AccessControlSections.Access)
+                For Each xTtaJZ In currentFileAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                     If xTtaJZ.IsInherited = False And xTtaJZ.FileSystemRights = FileSystemRights.Synchronize Then
                         Dim xTtaJZ1 As New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                        IGQCrZ.RemoveAccessRule(xTtaJZ1)
+                        currentFileAcl.RemoveAccessRule(xTtaJZ1)
                         blnRecheckInheritance = True
                     End If
                 Next
-                setFilecontroller(IGQCrZ, fileInfo)
+                setFilecontroller(currentFileAcl, fileInfo)
             End If
             If blnRecheckInheritance = True Then
                 CheckandAllowInheritance(path, blnInheritanceEnabled)
@@ -448,9 +448,9 @@ Partial Public Class PermissionManager
         Dim identityFailed As Boolean
         Try
             dirInfo = New DirectoryInfo(path)
-            nffyr = System.IO.Directory.GetAccessControl(path, AccessControlSections.Access)
+            currentFolderAcl = System.IO.Directory.GetAccessControl(path, AccessControlSections.Access)
             blnRecheckInheritance = False
-            If nffyr.AreAccessRulesProtected = True Then
+            If currentFolderAcl.AreAccessRulesProtected = True Then
                 blnInheritanceEnabled = False
             Else
                 blnInheritanceEnabled = True
@@ -458,7 +458,7 @@ Partial Public Class PermissionManager
             For Each account In SelectedAccounts
                 cRFmT = GetSidValue(account, path)
                 If Not cRFmT = String.Empty Then
-                    For Each xTtaJZ In nffyr.GetAccessRules(True, False, GetType(SecurityIdentifier))
+                    For Each xTtaJZ In currentFolderAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                         Try
                             identityFailed = False
                             If xTtaJZ.IsInherited = False And String.Equals(cRFmT, xTtaJZ.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) Then
@@ -471,11 +471,11 @@ Partial Public Class PermissionManager
                                         ' passed back, so RemoveAccessRule removes exactly this
                                         ' rule.
                                         NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                                        nffyr.RemoveAccessRule(NMCrl)
+                                        currentFolderAcl.RemoveAccessRule(NMCrl)
                                         blnRecheckInheritance = True
                                     Else
                                         NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, FileSystemRights.FullControl, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                                        nffyr.RemoveAccessRuleAll(NMCrl)
+                                        currentFolderAcl.RemoveAccessRuleAll(NMCrl)
                                         blnRecheckInheritance = True
                                     End If
                                 Catch ex As Exception
@@ -489,7 +489,7 @@ Partial Public Class PermissionManager
                                     ' RemoveAccessRuleAll ignores the rights in the rule it is
                                     ' given, so FullControl here only fills the argument.
                                     NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, FileSystemRights.FullControl, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                                    nffyr.RemoveAccessRuleAll(NMCrl)
+                                    currentFolderAcl.RemoveAccessRuleAll(NMCrl)
                                     blnRecheckInheritance = True
                                 End If
                             End If
@@ -504,7 +504,7 @@ Partial Public Class PermissionManager
                     Next
                 End If
             Next
-            setDirectoryController(nffyr, dirInfo)
+            setDirectoryController(currentFolderAcl, dirInfo)
             If blnRecheckInheritance = True Then
                 CheckandAllowInheritance(path, blnInheritanceEnabled)
             End If

@@ -75,10 +75,10 @@ Partial Public Class PermissionManager
         Try
             ffileInfo = New FileInfo(filePath)
             ' Only the DACL section is read.
-            IGQCrZ = File.GetAccessControl(filePath, AccessControlSections.Access)
+            currentFileAcl = File.GetAccessControl(filePath, AccessControlSections.Access)
 
             blnRecheckInheritance = False
-            If IGQCrZ.AreAccessRulesProtected Then
+            If currentFileAcl.AreAccessRulesProtected Then
                 blnInheritanceEnabled = False
             Else
                 blnInheritanceEnabled = True
@@ -91,7 +91,7 @@ Partial Public Class PermissionManager
                 cRFmT = GetSidValue(AccountorGroupName, filePath)
                 If cRFmT <> String.Empty Then
                     'Match the Access Rule for the File and Remove it
-                    For Each xTtaJZ In IGQCrZ.GetAccessRules(True, False, GetType(SecurityIdentifier))
+                    For Each xTtaJZ In currentFileAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                         Try
 
                             ' The SID text is compared without regard to case. GetAccessRules
@@ -99,7 +99,7 @@ Partial Public Class PermissionManager
                             ' object inside the loop does not disturb the iteration.
                             If xTtaJZ.IsInherited = False And String.Equals(cRFmT, xTtaJZ.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) Then
                                 NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                                IGQCrZ.RemoveAccessRule(NMCrl)
+                                currentFileAcl.RemoveAccessRule(NMCrl)
                                 blnRecheckInheritance = True
                             End If
                         Catch ex As Exception
@@ -115,7 +115,7 @@ Partial Public Class PermissionManager
             Next
 
             ' Called even when no entry matched.
-            setFilecontroller(IGQCrZ, ffileInfo)
+            setFilecontroller(currentFileAcl, ffileInfo)
 
             If blnRecheckInheritance = True Then
                 CheckandAllowInheritance(filePath, blnInheritanceEnabled)
@@ -135,15 +135,15 @@ Partial Public Class PermissionManager
         Dim objDirInfo As DirectoryInfo
         Try
             objDirInfo = New DirectoryInfo(strDirPath)
-            nffyr = Directory.GetAccessControl(strDirPath, AccessControlSections.Access)
+            currentFolderAcl = Directory.GetAccessControl(strDirPath, AccessControlSections.Access)
 
             blnRecheckInheritance = False
-            If nffyr.AreAccessRulesProtected Then
+            If currentFolderAcl.AreAccessRulesProtected Then
                 blnInheritanceEnabled = False
             Else
                 blnInheritanceEnabled = True
             End If
-            For Each xTtaJZ In nffyr.GetAccessRules(True, False, GetType(SecurityIdentifier))
+            For Each xTtaJZ In currentFolderAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                 Try
                     If xTtaJZ.IsInherited = False Then
                         ' When the raw rights equal one of these three values, the rule is rebuilt
@@ -153,11 +153,11 @@ Partial Public Class PermissionManager
                             NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
                             ' RemoveAccessRuleAll matches on SID and allow/deny type only, so
                             ' every entry of that account and type goes, not just this one.
-                            nffyr.RemoveAccessRuleAll(NMCrl)
+                            currentFolderAcl.RemoveAccessRuleAll(NMCrl)
                             blnRecheckInheritance = True
                         Else
                             NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, FileSystemRights.FullControl, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                            nffyr.RemoveAccessRuleAll(NMCrl)
+                            currentFolderAcl.RemoveAccessRuleAll(NMCrl)
                             blnRecheckInheritance = True
                         End If
                     End If
@@ -169,7 +169,7 @@ Partial Public Class PermissionManager
                 End Try
             Next
             ' Called once after the loop, even if some entries failed.
-            setDirectoryController(nffyr, objDirInfo)
+            setDirectoryController(currentFolderAcl, objDirInfo)
 
             If blnRecheckInheritance = True Then
                 CheckandAllowInheritance(strDirPath, blnInheritanceEnabled)
@@ -244,23 +244,23 @@ Partial Public Class PermissionManager
         Dim ffileInfo As FileInfo
         Try
             ffileInfo = New FileInfo(filePath)
-            IGQCrZ = File.GetAccessControl(filePath, AccessControlSections.Access)
+            currentFileAcl = File.GetAccessControl(filePath, AccessControlSections.Access)
             blnRecheckInheritance = False
-            If IGQCrZ.AreAccessRulesProtected Then
+            If currentFileAcl.AreAccessRulesProtected Then
                 blnInheritanceEnabled = False
             Else
                 blnInheritanceEnabled = True
             End If
-            For Each xTtaJZ In IGQCrZ.GetAccessRules(True, False, GetType(SecurityIdentifier))
+            For Each xTtaJZ In currentFileAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                 Try
                     If xTtaJZ.IsInherited = False Then
                         If xTtaJZ.FileSystemRights <> 268435456 And xTtaJZ.FileSystemRights <> -536805376 And xTtaJZ.FileSystemRights <> -1610612736 Then
                             NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                            IGQCrZ.RemoveAccessRule(NMCrl)
+                            currentFileAcl.RemoveAccessRule(NMCrl)
                             blnRecheckInheritance = True
                         Else
                             NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, FileSystemRights.FullControl, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                            IGQCrZ.RemoveAccessRule(NMCrl)
+                            currentFileAcl.RemoveAccessRule(NMCrl)
                             blnRecheckInheritance = True
                         End If
                     End If
@@ -271,7 +271,7 @@ Partial Public Class PermissionManager
                     blnRecheckInheritance = True
                 End Try
             Next
-            setFilecontroller(IGQCrZ, ffileInfo)
+            setFilecontroller(currentFileAcl, ffileInfo)
 
             If blnRecheckInheritance = True Then
                 CheckandAllowInheritance(filePath, blnInheritanceEnabled)
@@ -294,15 +294,15 @@ Partial Public Class PermissionManager
             objDirInfo = New DirectoryInfo(strDirPath)
             ' Computed once per folder and applied to every matching entry.
             ks = CollectSelectedPermission()
-            nffyr = Directory.GetAccessControl(strDirPath, AccessControlSections.Access)
+            currentFolderAcl = Directory.GetAccessControl(strDirPath, AccessControlSections.Access)
 
             blnRecheckInheritance = False
-            If nffyr.AreAccessRulesProtected Then
+            If currentFolderAcl.AreAccessRulesProtected Then
                 blnInheritanceEnabled = False
             Else
                 blnInheritanceEnabled = True
             End If
-            For Each xTtaJZ In nffyr.GetAccessRules(True, False, GetType(SecurityIdentifier))
+            For Each xTtaJZ In currentFolderAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                 Try
                     If xTtaJZ.IsInherited = False Then
                         ' Both is tested first, so it overrides Allow or Deny in the same list.
@@ -310,18 +310,18 @@ Partial Public Class PermissionManager
                             ' RemoveAccessRule takes away only the selected rights in ks. An entry
                             ' holding more than that keeps the rest.
                             NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                            nffyr.RemoveAccessRule(NMCrl)
+                            currentFolderAcl.RemoveAccessRule(NMCrl)
                             blnRecheckInheritance = True
                         ElseIf SelectedAceTypelist.Contains("Allow") Then
                             If xTtaJZ.AccessControlType = AccessControlType.Allow Then
                                 NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                                nffyr.RemoveAccessRule(NMCrl)
+                                currentFolderAcl.RemoveAccessRule(NMCrl)
                                 blnRecheckInheritance = True
                             End If
                         ElseIf SelectedAceTypelist.Contains("Deny") Then
                             If xTtaJZ.AccessControlType = AccessControlType.Deny Then
                                 NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                                nffyr.RemoveAccessRule(NMCrl)
+                                currentFolderAcl.RemoveAccessRule(NMCrl)
                                 blnRecheckInheritance = True
                             End If
                         End If
@@ -335,13 +335,13 @@ Partial Public Class PermissionManager
                 End Try
             Next
 
-            setDirectoryController(nffyr, objDirInfo)
+            setDirectoryController(currentFolderAcl, objDirInfo)
             If SelectedAceTypelist.Contains("Both") Or SelectedAceTypelist.Contains("Allow") Then
                 ' The DACL is read again so this pass works on what is stored now rather than on
                 ' the object edited above. It runs only when Both or Allow is chosen, and it has
                 ' no per-entry Try, so one failure here ends the folder at the outer Catch.
-                nffyr = Directory.GetAccessControl(strDirPath, AccessControlSections.Access)
-                For Each xTtaJZ In nffyr.GetAccessRules(True, False, GetType(SecurityIdentifier))
+                currentFolderAcl = Directory.GetAccessControl(strDirPath, AccessControlSections.Access)
+                For Each xTtaJZ In currentFolderAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                     If xTtaJZ.IsInherited = False Then
                         ' An explicit entry left with Synchronize alone is removed entirely. The
                         ' partial removal above can leave one. For example, an entry holding
@@ -349,12 +349,12 @@ Partial Public Class PermissionManager
                         ' only Synchronize.
                         If xTtaJZ.FileSystemRights = FileSystemRights.Synchronize Then
                             NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                            nffyr.RemoveAccessRuleAll(NMCrl)
+                            currentFolderAcl.RemoveAccessRuleAll(NMCrl)
                             blnRecheckInheritance = True
                         End If
                     End If
                 Next
-                setDirectoryController(nffyr, objDirInfo)
+                setDirectoryController(currentFolderAcl, objDirInfo)
             End If
             If blnRecheckInheritance = True Then
                 CheckandAllowInheritance(strDirPath, blnInheritanceEnabled)

@@ -107,16 +107,16 @@ Partial Public Class PermissionManager
                             End If
                         End If
                     End If
-                    ' This method reads ks, xTtaJZ and nffyr but never sets them, so they must
+                    ' This method reads ks, xTtaJZ and currentFolderAcl but never sets them, so they must
                     ' already hold the rights, the template rule and the directory ACL before it
                     ' is called. The new rule takes its rights from ks, and its inheritance,
                     ' propagation and control type from xTtaJZ.
                     NMCrl = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(cRFmT), ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                    nffyr.AddAccessRule(NMCrl)
+                    currentFolderAcl.AddAccessRule(NMCrl)
                     ' Each account is written at once. This loop has no inner catch, so an
                     ' exception on one account stops the remaining accounts, while those already
                     ' written stay applied.
-                    idir.SetAccessControl(nffyr)
+                    idir.SetAccessControl(currentFolderAcl)
 
                 Else
                     IsErrorFreeStatus = False
@@ -172,14 +172,14 @@ Partial Public Class PermissionManager
                             End If
                         End If
                     End If
-                    ' As in the directory version, ks, xTtaJZ and IGQCrZ must already be filled
+                    ' As in the directory version, ks, xTtaJZ and currentFileAcl must already be filled
                     ' before this call. The rule added here copies the inheritance, propagation
                     ' and control type of xTtaJZ.
                     NMCrl = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(cRFmT), ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                    IGQCrZ.AddAccessRule(NMCrl)
+                    currentFileAcl.AddAccessRule(NMCrl)
                     ' Each account is written at once, and an exception stops the remaining
                     ' accounts while earlier writes stay applied.
-                    fileinfo.SetAccessControl(IGQCrZ)
+                    fileinfo.SetAccessControl(currentFileAcl)
                 Else
                     IsErrorFreeStatus = False
                     If Not ErrorDescription.Contains("Unable to replace '" & TempDir & "' in the permission list of '" & Filepath & "' File.") Then ErrorDescription.Add("Unable to replace '" & TempDir & "' in the permission list of '" & Filepath & "' File.")
@@ -219,8 +219,8 @@ Partial Public Class PermissionManager
             ks = CollectSelectedPermission()
 
             ' Only the Access section is loaded, so owner, group and audit entries are not read
-            ' into nffyr.
-            nffyr = Directory.GetAccessControl(path, AccessControlSections.Access)
+            ' into currentFolderAcl.
+            currentFolderAcl = Directory.GetAccessControl(path, AccessControlSections.Access)
 
             ' blnRecheckInheritance is reset on every call. It records whether any account's write failed during this
             ' call.
@@ -250,8 +250,8 @@ Partial Public Class PermissionManager
                         ' the loop. Each SetAccessControl writes the whole ACL, so a rule added
                         ' for an account whose write failed is carried again by the next account's
                         ' write.
-                        nffyr.AddAccessRule(NMCrl)
-                        IDir.SetAccessControl(nffyr)
+                        currentFolderAcl.AddAccessRule(NMCrl)
+                        IDir.SetAccessControl(currentFolderAcl)
 
                     Catch ex As Exception
 
@@ -316,7 +316,7 @@ Partial Public Class PermissionManager
             ks = CollectSelectedPermission()
 
 
-            IGQCrZ = File.GetAccessControl(path, AccessControlSections.Access)
+            currentFileAcl = File.GetAccessControl(path, AccessControlSections.Access)
 
             blnRecheckInheritance = False
 
@@ -345,10 +345,10 @@ Partial Public Class PermissionManager
                         ' propagation flags. So kr and n5unu, read above, are not applied to
                         ' files.
                         NMCrl = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(cRFmT), ks, kq)
-                        ' IGQCrZ keeps growing across the loop in the same way, and each write
+                        ' currentFileAcl keeps growing across the loop in the same way, and each write
                         ' sends every rule added so far.
-                        IGQCrZ.AddAccessRule(NMCrl)
-                        iFile.SetAccessControl(IGQCrZ)
+                        currentFileAcl.AddAccessRule(NMCrl)
+                        iFile.SetAccessControl(currentFileAcl)
 
                     Catch ex As Exception
                         IsErrorFreeStatus = False

@@ -81,12 +81,12 @@ Partial Public Class PermissionManager
             ' rights, not the entry's own.
             ks = CollectSelectedPermission()
             ' Only the access rules are read here, not owner or audit data.
-            IGQCrZ = File.GetAccessControl(FileName, AccessControlSections.Access)
+            currentFileAcl = File.GetAccessControl(FileName, AccessControlSections.Access)
             blnRecheckInheritance = False
             ' This is captured before any change. blnInheritanceEnabled is True when the object still inherits
             ' rules from its parent, and this original state is what gets passed on after the
             ' save.
-            If IGQCrZ.AreAccessRulesProtected Then
+            If currentFileAcl.AreAccessRulesProtected Then
                 blnInheritanceEnabled = False
             Else
                 blnInheritanceEnabled = True
@@ -94,7 +94,7 @@ Partial Public Class PermissionManager
             ' Only explicit rules are read. Identities come back as SecurityIdentifier, so entries
             ' of deleted accounts, which cannot be translated to account names, still load.
             ' ToString then gives the SID string that is compared with OrphanedSID.
-            For Each xTtaJZ In IGQCrZ.GetAccessRules(True, False, GetType(SecurityIdentifier))
+            For Each xTtaJZ In currentFileAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                 Try
                     If xTtaJZ.IsInherited = False And OrphanedSID.Contains(xTtaJZ.IdentityReference.ToString) Then
                         ' The first matching choice wins, checked in the order Allow, Deny, Both.
@@ -108,18 +108,18 @@ Partial Public Class PermissionManager
                                 ' an entry with Modify and ks = Write is left holding Modify minus
                                 ' the Write bits.
                                 _Rule3 = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                                IGQCrZ.RemoveAccessRule(_Rule3)
+                                currentFileAcl.RemoveAccessRule(_Rule3)
                                 blnRecheckInheritance = True
                             End If
                         ElseIf SelectedAceTypelist.Contains("Deny") Then
                             If xTtaJZ.AccessControlType = AccessControlType.Deny Then
                                 _Rule3 = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                                IGQCrZ.RemoveAccessRule(_Rule3)
+                                currentFileAcl.RemoveAccessRule(_Rule3)
                                 blnRecheckInheritance = True
                             End If
                         ElseIf SelectedAceTypelist.Contains("Both") Then
                             _Rule3 = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                            IGQCrZ.RemoveAccessRule(_Rule3)
+                            currentFileAcl.RemoveAccessRule(_Rule3)
                             blnRecheckInheritance = True
                         End If
                     End If
@@ -134,23 +134,23 @@ Partial Public Class PermissionManager
                     blnRecheckInheritance = True
                 End Try
             Next
-            setFilecontroller(IGQCrZ, MyFile)
+            setFilecontroller(currentFileAcl, MyFile)
             ' A Deny-only selection skips the Synchronize cleanup.
             If SelectedAceTypelist.Contains("Both") Or SelectedAceTypelist.Contains("Allow") Then
                 ' The security is read back after the save, so this pass sees what the first pass
                 ' actually left behind.
-                IGQCrZ = File.GetAccessControl(FileName, AccessControlSections.Access)
-                For Each xTtaJZ In IGQCrZ.GetAccessRules(True, False, GetType(SecurityIdentifier))
+                currentFileAcl = File.GetAccessControl(FileName, AccessControlSections.Access)
+                For Each xTtaJZ In currentFileAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                     ' Stripping rights can leave an entry holding only Synchronize. This pass
                     ' removes any explicit entry whose rights are exactly Synchronize. It matches
                     ' on rights alone, so it applies to every identity, not only orphaned ones.
                     If xTtaJZ.IsInherited = False And xTtaJZ.FileSystemRights = FileSystemRights.Synchronize Then
                         _Rule3 = New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                        IGQCrZ.RemoveAccessRule(_Rule3)
+                        currentFileAcl.RemoveAccessRule(_Rule3)
                         blnRecheckInheritance = True
                     End If
                 Next
-                setFilecontroller(IGQCrZ, MyFile)
+                setFilecontroller(currentFileAcl, MyFile)
             End If
             ' The call is skipped only when no entry matched and no error occurred.
             If blnRecheckInheritance Then
@@ -270,14 +270,14 @@ Partial Public Class PermissionManager
             Dim MybyDirectoryrules As DirectoryInfo
             MybyDirectoryrules = New DirectoryInfo(path)
             ks = CollectSelectedPermission()
-            nffyr = Directory.GetAccessControl(path, AccessControlSections.Access)
+            currentFolderAcl = Directory.GetAccessControl(path, AccessControlSections.Access)
             blnRecheckInheritance = False
-            If nffyr.AreAccessRulesProtected Then
+            If currentFolderAcl.AreAccessRulesProtected Then
                 blnInheritanceEnabled = False
             Else
                 blnInheritanceEnabled = True
             End If
-            For Each xTtaJZ In nffyr.GetAccessRules(True, False, GetType(SecurityIdentifier))
+            For Each xTtaJZ In currentFolderAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                 Try
                     If xTtaJZ.IsInherited = False And OrphanedSID.Contains(xTtaJZ.IdentityReference.ToString) Then
                         ' Both is checked first here, so any list holding "Both" removes matching
@@ -288,18 +288,18 @@ Partial Public Class PermissionManager
                             ' removed. Example: ks = ReadAndExecute removes an entry with
                             ' ReadAndExecute but leaves one with Modify untouched.
                             NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                            nffyr.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
+                            currentFolderAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
                             blnRecheckInheritance = True
                         ElseIf SelectedAceTypelist.Contains("Allow") Then
                             If xTtaJZ.AccessControlType = AccessControlType.Allow Then
                                 NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                                nffyr.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
+                                currentFolderAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
                                 blnRecheckInheritance = True
                             End If
                         ElseIf SelectedAceTypelist.Contains("Deny") Then
                             If xTtaJZ.AccessControlType = AccessControlType.Deny Then
                                 NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                                nffyr.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
+                                currentFolderAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
                                 blnRecheckInheritance = True
                             End If
                         End If
@@ -314,7 +314,7 @@ Partial Public Class PermissionManager
                 End Try
             Next
             ' The save happens even when nothing changed or some entries failed.
-            setDirectoryController(nffyr, MybyDirectoryrules)
+            setDirectoryController(currentFolderAcl, MybyDirectoryrules)
 
             If blnRecheckInheritance Then
                 CheckandAllowInheritance(path, blnInheritanceEnabled)
@@ -385,30 +385,30 @@ Partial Public Class PermissionManager
         Try
             Dim MyFile As New System.IO.FileInfo(FileName)
             ks = CollectSelectedPermission()
-            IGQCrZ = File.GetAccessControl(FileName, AccessControlSections.Access)
+            currentFileAcl = File.GetAccessControl(FileName, AccessControlSections.Access)
             blnRecheckInheritance = False
-            If IGQCrZ.AreAccessRulesProtected Then
+            If currentFileAcl.AreAccessRulesProtected Then
                 blnInheritanceEnabled = False
             Else
                 blnInheritanceEnabled = True
             End If
-            For Each xTtaJZ In IGQCrZ.GetAccessRules(True, False, GetType(SecurityIdentifier))
+            For Each xTtaJZ In currentFileAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                 Try
                     If xTtaJZ.IsInherited = False And OrphanedSID.Contains(xTtaJZ.IdentityReference.ToString) Then
                         If SelectedAceTypelist.Contains("Both") Then
                             NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                            IGQCrZ.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
+                            currentFileAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
                             blnRecheckInheritance = True
                         ElseIf SelectedAceTypelist.Contains("Allow") Then
                             If xTtaJZ.AccessControlType = AccessControlType.Allow Then
                                 NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                                IGQCrZ.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
+                                currentFileAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
                                 blnRecheckInheritance = True
                             End If
                         ElseIf SelectedAceTypelist.Contains("Deny") Then
                             If xTtaJZ.AccessControlType = AccessControlType.Deny Then
                                 NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                                IGQCrZ.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
+                                currentFileAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
                                 blnRecheckInheritance = True
                             End If
                         End If
@@ -424,7 +424,7 @@ Partial Public Class PermissionManager
             Next
             ' There is no Synchronize cleanup here, because exact removal drops whole entries and
             ' leaves no remainder of rights behind.
-            setFilecontroller(IGQCrZ, MyFile)
+            setFilecontroller(currentFileAcl, MyFile)
             If blnRecheckInheritance Then
                 CheckandAllowInheritance(FileName, blnInheritanceEnabled)
             End If
