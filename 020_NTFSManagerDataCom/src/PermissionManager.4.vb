@@ -18,7 +18,7 @@ Partial Public Class PermissionManager
     Private blnInheritanceEnabled As Boolean
     Private currentFolderAcl As DirectorySecurity
     Private currentFileAcl As FileSecurity
-    Private xTtaJZ As FileSystemAccessRule
+    Private existingRule As FileSystemAccessRule
     Private ks As FileSystemRights
     Private NMCrl As FileSystemAccessRule
     Private cRFmT As String
@@ -52,37 +52,37 @@ Partial Public Class PermissionManager
                 If Not cRFmT = String.Empty Then
                     ' Explicit rules only, with identities given as SIDs, so they can be compared
                     ' with the SID string from GetSidValue.
-                    For Each xTtaJZ In currentFolderAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
+                    For Each existingRule In currentFolderAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                         Try
                             ' The SID match ignores case.
-                            If xTtaJZ.IsInherited = False And String.Equals(cRFmT, xTtaJZ.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) Then
+                            If existingRule.IsInherited = False And String.Equals(cRFmT, existingRule.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) Then
                                 ' The ace types are checked in the order Allow, Deny, Both. When
                                 ' the list holds more than one, only the first one found applies.
                                 If (SelectedAceTypelist.Contains("Allow")) Then
-                                    If xTtaJZ.AccessControlType = AccessControlType.Allow Then
+                                    If existingRule.AccessControlType = AccessControlType.Allow Then
                                         ' The rule keeps the existing inheritance and propagation
                                         ' flags, so RemoveAccessRule matches this rule and clears
                                         ' only the bits in ks, leaving the rule's other rights in
                                         ' place.
-                                        Dim xTtaJZ1 As New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                                        currentFolderAcl.RemoveAccessRule(xTtaJZ1)
+                                        Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                        currentFolderAcl.RemoveAccessRule(ruleToRemove)
                                         blnRecheckInheritance = True
                                         ' In the Allow and Deny modes only the first matching rule
                                         ' per account is changed.
                                         Exit For
                                     End If
                                 ElseIf (SelectedAceTypelist.Contains("Deny")) Then
-                                    If xTtaJZ.AccessControlType = AccessControlType.Deny Then
-                                        Dim xTtaJZ1 As New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                                        currentFolderAcl.RemoveAccessRule(xTtaJZ1)
+                                    If existingRule.AccessControlType = AccessControlType.Deny Then
+                                        Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                        currentFolderAcl.RemoveAccessRule(ruleToRemove)
                                         blnRecheckInheritance = True
                                         Exit For
                                     End If
                                 ElseIf (SelectedAceTypelist.Contains("Both")) Then
                                     ' The Both mode does not exit early, so every explicit rule of
                                     ' the account is trimmed, Allow and Deny alike.
-                                    Dim xTtaJZ1 As New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                                    currentFolderAcl.RemoveAccessRule(xTtaJZ1)
+                                    Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                    currentFolderAcl.RemoveAccessRule(ruleToRemove)
                                     blnRecheckInheritance = True
                                 End If
                             End If
@@ -108,10 +108,10 @@ Partial Public Class PermissionManager
             If SelectedAceTypelist.Contains("Both") = True Or SelectedAceTypelist.Contains("Allow") = True Then
                 ' Read again so this pass sees the descriptor as it is after TcXM2Z.
                 currentFolderAcl = System.IO.Directory.GetAccessControl(path, AccessControlSections.Access)
-                For Each xTtaJZ In currentFolderAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
-                    If xTtaJZ.IsInherited = False And xTtaJZ.FileSystemRights = FileSystemRights.Synchronize Then
-                        Dim xTtaJZ1 As New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                        currentFolderAcl.RemoveAccessRuleAll(xTtaJZ1)
+                For Each existingRule In currentFolderAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
+                    If existingRule.IsInherited = False And existingRule.FileSystemRights = FileSystemRights.Synchronize Then
+                        Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, existingRule.FileSystemRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                        currentFolderAcl.RemoveAccessRuleAll(ruleToRemove)
                         blnRecheckInheritance = True
                     End If
                 Next
@@ -207,26 +207,26 @@ Partial Public Class PermissionManager
             For Each account As String In SelectedAccounts
                 cRFmT = GetSidValue(account, path)
                 If Not cRFmT = String.Empty Then
-                    For Each xTtaJZ In currentFileAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
+                    For Each existingRule In currentFileAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                         Try
-                            If xTtaJZ.IsInherited = False And String.Equals(cRFmT, xTtaJZ.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) Then
+                            If existingRule.IsInherited = False And String.Equals(cRFmT, existingRule.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) Then
                                 If (SelectedAceTypelist.Contains("Allow")) Then
-                                    If xTtaJZ.AccessControlType = AccessControlType.Allow Then
-                                        Dim xTtaJZ1 As New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                                        currentFileAcl.RemoveAccessRule(xTtaJZ1)
+                                    If existingRule.AccessControlType = AccessControlType.Allow Then
+                                        Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                        currentFileAcl.RemoveAccessRule(ruleToRemove)
                                         blnRecheckInheritance = True
                                         Exit For
                                     End If
                                 ElseIf (SelectedAceTypelist.Contains("Deny")) Then
-                                    If xTtaJZ.AccessControlType = AccessControlType.Deny Then
-                                        Dim xTtaJZ1 As New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                                        currentFileAcl.RemoveAccessRule(xTtaJZ1)
+                                    If existingRule.AccessControlType = AccessControlType.Deny Then
+                                        Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                        currentFileAcl.RemoveAccessRule(ruleToRemove)
                                         blnRecheckInheritance = True
                                         Exit For
                                     End If
                                 ElseIf (SelectedAceTypelist.Contains("Both")) Then
-                                    Dim xTtaJZ1 As New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                                    currentFileAcl.RemoveAccessRule(xTtaJZ1)
+                                    Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                    currentFileAcl.RemoveAccessRule(ruleToRemove)
                                     blnRecheckInheritance = True
                                 End If
                             End If
@@ -249,10 +249,10 @@ Partial Public Class PermissionManager
             setFilecontroller(currentFileAcl, fileInfo)
             If SelectedAceTypelist.Contains("Both") = True Or SelectedAceTypelist.Contains("Allow") = True Then
                 currentFileAcl = System.IO.File.GetAccessControl(path, AccessControlSections.Access)
-                For Each xTtaJZ In currentFileAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
-                    If xTtaJZ.IsInherited = False And xTtaJZ.FileSystemRights = FileSystemRights.Synchronize Then
-                        Dim xTtaJZ1 As New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
-                        currentFileAcl.RemoveAccessRule(xTtaJZ1)
+                For Each existingRule In currentFileAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
+                    If existingRule.IsInherited = False And existingRule.FileSystemRights = FileSystemRights.Synchronize Then
+                        Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, existingRule.FileSystemRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                        currentFileAcl.RemoveAccessRule(ruleToRemove)
                         blnRecheckInheritance = True
                     End If
                 Next
@@ -458,23 +458,23 @@ Partial Public Class PermissionManager
             For Each account In SelectedAccounts
                 cRFmT = GetSidValue(account, path)
                 If Not cRFmT = String.Empty Then
-                    For Each xTtaJZ In currentFolderAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
+                    For Each existingRule In currentFolderAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                         Try
                             identityFailed = False
-                            If xTtaJZ.IsInherited = False And String.Equals(cRFmT, xTtaJZ.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) Then
+                            If existingRule.IsInherited = False And String.Equals(cRFmT, existingRule.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) Then
                                 Try
                                     ' For rules holding one of these three exact rights values, an
                                     ' exact-rights match is not used. RemoveAccessRuleAll removes
                                     ' every rule of that identity and access type instead.
-                                    If xTtaJZ.FileSystemRights <> -1610612736 And xTtaJZ.FileSystemRights <> -536805376 And xTtaJZ.FileSystemRights <> 268435456 Then
+                                    If existingRule.FileSystemRights <> -1610612736 And existingRule.FileSystemRights <> -536805376 And existingRule.FileSystemRights <> 268435456 Then
                                         ' For other values, the rule's own rights and flags are
                                         ' passed back, so RemoveAccessRule removes exactly this
                                         ' rule.
-                                        NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                                        NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, existingRule.FileSystemRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                         currentFolderAcl.RemoveAccessRule(NMCrl)
                                         blnRecheckInheritance = True
                                     Else
-                                        NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, FileSystemRights.FullControl, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                                        NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, FileSystemRights.FullControl, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                         currentFolderAcl.RemoveAccessRuleAll(NMCrl)
                                         blnRecheckInheritance = True
                                     End If
@@ -488,7 +488,7 @@ Partial Public Class PermissionManager
                                 If identityFailed Then
                                     ' RemoveAccessRuleAll ignores the rights in the rule it is
                                     ' given, so FullControl here only fills the argument.
-                                    NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, FileSystemRights.FullControl, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                                    NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, FileSystemRights.FullControl, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                     currentFolderAcl.RemoveAccessRuleAll(NMCrl)
                                     blnRecheckInheritance = True
                                 End If

@@ -91,14 +91,14 @@ Partial Public Class PermissionManager
                 cRFmT = GetSidValue(AccountorGroupName, filePath)
                 If cRFmT <> String.Empty Then
                     'Match the Access Rule for the File and Remove it
-                    For Each xTtaJZ In currentFileAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
+                    For Each existingRule In currentFileAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                         Try
 
                             ' The SID text is compared without regard to case. GetAccessRules
                             ' returns a separate collection, so removing rules from the security
                             ' object inside the loop does not disturb the iteration.
-                            If xTtaJZ.IsInherited = False And String.Equals(cRFmT, xTtaJZ.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) Then
-                                NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                            If existingRule.IsInherited = False And String.Equals(cRFmT, existingRule.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) Then
+                                NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, existingRule.FileSystemRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                 currentFileAcl.RemoveAccessRule(NMCrl)
                                 blnRecheckInheritance = True
                             End If
@@ -143,20 +143,20 @@ Partial Public Class PermissionManager
             Else
                 blnInheritanceEnabled = True
             End If
-            For Each xTtaJZ In currentFolderAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
+            For Each existingRule In currentFolderAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                 Try
-                    If xTtaJZ.IsInherited = False Then
+                    If existingRule.IsInherited = False Then
                         ' When the raw rights equal one of these three values, the rule is rebuilt
                         ' with FullControl instead of the stored value. Every other entry is
                         ' rebuilt as stored.
-                        If xTtaJZ.FileSystemRights <> 268435456 And xTtaJZ.FileSystemRights <> -536805376 And xTtaJZ.FileSystemRights <> -1610612736 Then
-                            NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                        If existingRule.FileSystemRights <> 268435456 And existingRule.FileSystemRights <> -536805376 And existingRule.FileSystemRights <> -1610612736 Then
+                            NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, existingRule.FileSystemRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                             ' RemoveAccessRuleAll matches on SID and allow/deny type only, so
                             ' every entry of that account and type goes, not just this one.
                             currentFolderAcl.RemoveAccessRuleAll(NMCrl)
                             blnRecheckInheritance = True
                         Else
-                            NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, FileSystemRights.FullControl, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                            NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, FileSystemRights.FullControl, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                             currentFolderAcl.RemoveAccessRuleAll(NMCrl)
                             blnRecheckInheritance = True
                         End If
@@ -251,15 +251,15 @@ Partial Public Class PermissionManager
             Else
                 blnInheritanceEnabled = True
             End If
-            For Each xTtaJZ In currentFileAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
+            For Each existingRule In currentFileAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                 Try
-                    If xTtaJZ.IsInherited = False Then
-                        If xTtaJZ.FileSystemRights <> 268435456 And xTtaJZ.FileSystemRights <> -536805376 And xTtaJZ.FileSystemRights <> -1610612736 Then
-                            NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                    If existingRule.IsInherited = False Then
+                        If existingRule.FileSystemRights <> 268435456 And existingRule.FileSystemRights <> -536805376 And existingRule.FileSystemRights <> -1610612736 Then
+                            NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, existingRule.FileSystemRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                             currentFileAcl.RemoveAccessRule(NMCrl)
                             blnRecheckInheritance = True
                         Else
-                            NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, FileSystemRights.FullControl, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                            NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, FileSystemRights.FullControl, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                             currentFileAcl.RemoveAccessRule(NMCrl)
                             blnRecheckInheritance = True
                         End If
@@ -302,25 +302,25 @@ Partial Public Class PermissionManager
             Else
                 blnInheritanceEnabled = True
             End If
-            For Each xTtaJZ In currentFolderAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
+            For Each existingRule In currentFolderAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                 Try
-                    If xTtaJZ.IsInherited = False Then
+                    If existingRule.IsInherited = False Then
                         ' Both is tested first, so it overrides Allow or Deny in the same list.
                         If SelectedAceTypelist.Contains("Both") Then
                             ' RemoveAccessRule takes away only the selected rights in ks. An entry
                             ' holding more than that keeps the rest.
-                            NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                            NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                             currentFolderAcl.RemoveAccessRule(NMCrl)
                             blnRecheckInheritance = True
                         ElseIf SelectedAceTypelist.Contains("Allow") Then
-                            If xTtaJZ.AccessControlType = AccessControlType.Allow Then
-                                NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                            If existingRule.AccessControlType = AccessControlType.Allow Then
+                                NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                 currentFolderAcl.RemoveAccessRule(NMCrl)
                                 blnRecheckInheritance = True
                             End If
                         ElseIf SelectedAceTypelist.Contains("Deny") Then
-                            If xTtaJZ.AccessControlType = AccessControlType.Deny Then
-                                NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                            If existingRule.AccessControlType = AccessControlType.Deny Then
+                                NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                 currentFolderAcl.RemoveAccessRule(NMCrl)
                                 blnRecheckInheritance = True
                             End If
@@ -341,14 +341,14 @@ Partial Public Class PermissionManager
                 ' the object edited above. It runs only when Both or Allow is chosen, and it has
                 ' no per-entry Try, so one failure here ends the folder at the outer Catch.
                 currentFolderAcl = Directory.GetAccessControl(strDirPath, AccessControlSections.Access)
-                For Each xTtaJZ In currentFolderAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
-                    If xTtaJZ.IsInherited = False Then
+                For Each existingRule In currentFolderAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
+                    If existingRule.IsInherited = False Then
                         ' An explicit entry left with Synchronize alone is removed entirely. The
                         ' partial removal above can leave one. For example, an entry holding
                         ' ReadAndExecute plus Synchronize, with ReadAndExecute selected, keeps
                         ' only Synchronize.
-                        If xTtaJZ.FileSystemRights = FileSystemRights.Synchronize Then
-                            NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                        If existingRule.FileSystemRights = FileSystemRights.Synchronize Then
+                            NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, existingRule.FileSystemRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                             currentFolderAcl.RemoveAccessRuleAll(NMCrl)
                             blnRecheckInheritance = True
                         End If

@@ -107,11 +107,11 @@ Partial Public Class PermissionManager
                             End If
                         End If
                     End If
-                    ' This method reads ks, xTtaJZ and currentFolderAcl but never sets them, so they must
+                    ' This method reads ks, existingRule and currentFolderAcl but never sets them, so they must
                     ' already hold the rights, the template rule and the directory ACL before it
                     ' is called. The new rule takes its rights from ks, and its inheritance,
-                    ' propagation and control type from xTtaJZ.
-                    NMCrl = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(cRFmT), ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                    ' propagation and control type from existingRule.
+                    NMCrl = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(cRFmT), ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                     currentFolderAcl.AddAccessRule(NMCrl)
                     ' Each account is written at once. This loop has no inner catch, so an
                     ' exception on one account stops the remaining accounts, while those already
@@ -172,10 +172,10 @@ Partial Public Class PermissionManager
                             End If
                         End If
                     End If
-                    ' As in the directory version, ks, xTtaJZ and currentFileAcl must already be filled
+                    ' As in the directory version, ks, existingRule and currentFileAcl must already be filled
                     ' before this call. The rule added here copies the inheritance, propagation
-                    ' and control type of xTtaJZ.
-                    NMCrl = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(cRFmT), ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                    ' and control type of existingRule.
+                    NMCrl = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(cRFmT), ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                     currentFileAcl.AddAccessRule(NMCrl)
                     ' Each account is written at once, and an exception stops the remaining
                     ' accounts while earlier writes stay applied.

@@ -94,31 +94,31 @@ Partial Public Class PermissionManager
             ' Only explicit rules are read. Identities come back as SecurityIdentifier, so entries
             ' of deleted accounts, which cannot be translated to account names, still load.
             ' ToString then gives the SID string that is compared with OrphanedSID.
-            For Each xTtaJZ In currentFileAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
+            For Each existingRule In currentFileAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                 Try
-                    If xTtaJZ.IsInherited = False And OrphanedSID.Contains(xTtaJZ.IdentityReference.ToString) Then
+                    If existingRule.IsInherited = False And OrphanedSID.Contains(existingRule.IdentityReference.ToString) Then
                         ' The first matching choice wins, checked in the order Allow, Deny, Both.
                         ' A list holding both "Allow" and "Both" therefore behaves as Allow only.
                         ' The exact-permission methods check Both first.
                         If SelectedAceTypelist.Contains("Allow") Then
-                            If xTtaJZ.AccessControlType = AccessControlType.Allow Then
+                            If existingRule.AccessControlType = AccessControlType.Allow Then
                                 ' The rule copies identity, flags and type from the entry and
                                 ' swaps in ks as rights. RemoveAccessRule then strips just those
                                 ' rights bits from matching entries and keeps the rest. Example:
                                 ' an entry with Modify and ks = Write is left holding Modify minus
                                 ' the Write bits.
-                                _Rule3 = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                                _Rule3 = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                 currentFileAcl.RemoveAccessRule(_Rule3)
                                 blnRecheckInheritance = True
                             End If
                         ElseIf SelectedAceTypelist.Contains("Deny") Then
-                            If xTtaJZ.AccessControlType = AccessControlType.Deny Then
-                                _Rule3 = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                            If existingRule.AccessControlType = AccessControlType.Deny Then
+                                _Rule3 = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                 currentFileAcl.RemoveAccessRule(_Rule3)
                                 blnRecheckInheritance = True
                             End If
                         ElseIf SelectedAceTypelist.Contains("Both") Then
-                            _Rule3 = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                            _Rule3 = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                             currentFileAcl.RemoveAccessRule(_Rule3)
                             blnRecheckInheritance = True
                         End If
@@ -140,12 +140,12 @@ Partial Public Class PermissionManager
                 ' The security is read back after the save, so this pass sees what the first pass
                 ' actually left behind.
                 currentFileAcl = File.GetAccessControl(FileName, AccessControlSections.Access)
-                For Each xTtaJZ In currentFileAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
+                For Each existingRule In currentFileAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                     ' Stripping rights can leave an entry holding only Synchronize. This pass
                     ' removes any explicit entry whose rights are exactly Synchronize. It matches
                     ' on rights alone, so it applies to every identity, not only orphaned ones.
-                    If xTtaJZ.IsInherited = False And xTtaJZ.FileSystemRights = FileSystemRights.Synchronize Then
-                        _Rule3 = New FileSystemAccessRule(xTtaJZ.IdentityReference, xTtaJZ.FileSystemRights, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                    If existingRule.IsInherited = False And existingRule.FileSystemRights = FileSystemRights.Synchronize Then
+                        _Rule3 = New FileSystemAccessRule(existingRule.IdentityReference, existingRule.FileSystemRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                         currentFileAcl.RemoveAccessRule(_Rule3)
                         blnRecheckInheritance = True
                     End If
@@ -277,9 +277,9 @@ Partial Public Class PermissionManager
             Else
                 blnInheritanceEnabled = True
             End If
-            For Each xTtaJZ In currentFolderAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
+            For Each existingRule In currentFolderAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                 Try
-                    If xTtaJZ.IsInherited = False And OrphanedSID.Contains(xTtaJZ.IdentityReference.ToString) Then
+                    If existingRule.IsInherited = False And OrphanedSID.Contains(existingRule.IdentityReference.ToString) Then
                         ' Both is checked first here, so any list holding "Both" removes matching
                         ' Allow and Deny entries alike.
                         If SelectedAceTypelist.Contains("Both") Then
@@ -287,18 +287,18 @@ Partial Public Class PermissionManager
                             ' rights all match, so only entries whose rights equal ks exactly are
                             ' removed. Example: ks = ReadAndExecute removes an entry with
                             ' ReadAndExecute but leaves one with Modify untouched.
-                            NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                            NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                             currentFolderAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
                             blnRecheckInheritance = True
                         ElseIf SelectedAceTypelist.Contains("Allow") Then
-                            If xTtaJZ.AccessControlType = AccessControlType.Allow Then
-                                NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                            If existingRule.AccessControlType = AccessControlType.Allow Then
+                                NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                 currentFolderAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
                                 blnRecheckInheritance = True
                             End If
                         ElseIf SelectedAceTypelist.Contains("Deny") Then
-                            If xTtaJZ.AccessControlType = AccessControlType.Deny Then
-                                NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                            If existingRule.AccessControlType = AccessControlType.Deny Then
+                                NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                 currentFolderAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
                                 blnRecheckInheritance = True
                             End If
@@ -392,22 +392,22 @@ Partial Public Class PermissionManager
             Else
                 blnInheritanceEnabled = True
             End If
-            For Each xTtaJZ In currentFileAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
+            For Each existingRule In currentFileAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                 Try
-                    If xTtaJZ.IsInherited = False And OrphanedSID.Contains(xTtaJZ.IdentityReference.ToString) Then
+                    If existingRule.IsInherited = False And OrphanedSID.Contains(existingRule.IdentityReference.ToString) Then
                         If SelectedAceTypelist.Contains("Both") Then
-                            NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                            NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                             currentFileAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
                             blnRecheckInheritance = True
                         ElseIf SelectedAceTypelist.Contains("Allow") Then
-                            If xTtaJZ.AccessControlType = AccessControlType.Allow Then
-                                NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                            If existingRule.AccessControlType = AccessControlType.Allow Then
+                                NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                 currentFileAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
                                 blnRecheckInheritance = True
                             End If
                         ElseIf SelectedAceTypelist.Contains("Deny") Then
-                            If xTtaJZ.AccessControlType = AccessControlType.Deny Then
-                                NMCrl = New FileSystemAccessRule(xTtaJZ.IdentityReference, ks, xTtaJZ.InheritanceFlags, xTtaJZ.PropagationFlags, xTtaJZ.AccessControlType)
+                            If existingRule.AccessControlType = AccessControlType.Deny Then
+                                NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                 currentFileAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
                                 blnRecheckInheritance = True
                             End If
