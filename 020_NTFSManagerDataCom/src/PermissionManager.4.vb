@@ -20,7 +20,7 @@ Partial Public Class PermissionManager
     Private currentFileAcl As FileSecurity
     Private existingRule As FileSystemAccessRule
     Private ks As FileSystemRights
-    Private NMCrl As FileSystemAccessRule
+    Private targetRule As FileSystemAccessRule
     Private cRFmT As String
     Private lo As String
 
@@ -470,12 +470,12 @@ Partial Public Class PermissionManager
                                         ' For other values, the rule's own rights and flags are
                                         ' passed back, so RemoveAccessRule removes exactly this
                                         ' rule.
-                                        NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, existingRule.FileSystemRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
-                                        currentFolderAcl.RemoveAccessRule(NMCrl)
+                                        targetRule = New FileSystemAccessRule(existingRule.IdentityReference, existingRule.FileSystemRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                        currentFolderAcl.RemoveAccessRule(targetRule)
                                         blnRecheckInheritance = True
                                     Else
-                                        NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, FileSystemRights.FullControl, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
-                                        currentFolderAcl.RemoveAccessRuleAll(NMCrl)
+                                        targetRule = New FileSystemAccessRule(existingRule.IdentityReference, FileSystemRights.FullControl, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                        currentFolderAcl.RemoveAccessRuleAll(targetRule)
                                         blnRecheckInheritance = True
                                     End If
                                 Catch ex As Exception
@@ -488,8 +488,8 @@ Partial Public Class PermissionManager
                                 If identityFailed Then
                                     ' RemoveAccessRuleAll ignores the rights in the rule it is
                                     ' given, so FullControl here only fills the argument.
-                                    NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, FileSystemRights.FullControl, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
-                                    currentFolderAcl.RemoveAccessRuleAll(NMCrl)
+                                    targetRule = New FileSystemAccessRule(existingRule.IdentityReference, FileSystemRights.FullControl, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                    currentFolderAcl.RemoveAccessRuleAll(targetRule)
                                     blnRecheckInheritance = True
                                 End If
                             End If

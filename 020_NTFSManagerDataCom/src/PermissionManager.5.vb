@@ -98,8 +98,8 @@ Partial Public Class PermissionManager
                             ' returns a separate collection, so removing rules from the security
                             ' object inside the loop does not disturb the iteration.
                             If existingRule.IsInherited = False And String.Equals(cRFmT, existingRule.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) Then
-                                NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, existingRule.FileSystemRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
-                                currentFileAcl.RemoveAccessRule(NMCrl)
+                                targetRule = New FileSystemAccessRule(existingRule.IdentityReference, existingRule.FileSystemRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                currentFileAcl.RemoveAccessRule(targetRule)
                                 blnRecheckInheritance = True
                             End If
                         Catch ex As Exception
@@ -150,14 +150,14 @@ Partial Public Class PermissionManager
                         ' with FullControl instead of the stored value. Every other entry is
                         ' rebuilt as stored.
                         If existingRule.FileSystemRights <> 268435456 And existingRule.FileSystemRights <> -536805376 And existingRule.FileSystemRights <> -1610612736 Then
-                            NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, existingRule.FileSystemRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                            targetRule = New FileSystemAccessRule(existingRule.IdentityReference, existingRule.FileSystemRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                             ' RemoveAccessRuleAll matches on SID and allow/deny type only, so
                             ' every entry of that account and type goes, not just this one.
-                            currentFolderAcl.RemoveAccessRuleAll(NMCrl)
+                            currentFolderAcl.RemoveAccessRuleAll(targetRule)
                             blnRecheckInheritance = True
                         Else
-                            NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, FileSystemRights.FullControl, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
-                            currentFolderAcl.RemoveAccessRuleAll(NMCrl)
+                            targetRule = New FileSystemAccessRule(existingRule.IdentityReference, FileSystemRights.FullControl, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                            currentFolderAcl.RemoveAccessRuleAll(targetRule)
                             blnRecheckInheritance = True
                         End If
                     End If
@@ -255,12 +255,12 @@ Partial Public Class PermissionManager
                 Try
                     If existingRule.IsInherited = False Then
                         If existingRule.FileSystemRights <> 268435456 And existingRule.FileSystemRights <> -536805376 And existingRule.FileSystemRights <> -1610612736 Then
-                            NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, existingRule.FileSystemRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
-                            currentFileAcl.RemoveAccessRule(NMCrl)
+                            targetRule = New FileSystemAccessRule(existingRule.IdentityReference, existingRule.FileSystemRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                            currentFileAcl.RemoveAccessRule(targetRule)
                             blnRecheckInheritance = True
                         Else
-                            NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, FileSystemRights.FullControl, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
-                            currentFileAcl.RemoveAccessRule(NMCrl)
+                            targetRule = New FileSystemAccessRule(existingRule.IdentityReference, FileSystemRights.FullControl, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                            currentFileAcl.RemoveAccessRule(targetRule)
                             blnRecheckInheritance = True
                         End If
                     End If
@@ -309,19 +309,19 @@ Partial Public Class PermissionManager
                         If SelectedAceTypelist.Contains("Both") Then
                             ' RemoveAccessRule takes away only the selected rights in ks. An entry
                             ' holding more than that keeps the rest.
-                            NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
-                            currentFolderAcl.RemoveAccessRule(NMCrl)
+                            targetRule = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                            currentFolderAcl.RemoveAccessRule(targetRule)
                             blnRecheckInheritance = True
                         ElseIf SelectedAceTypelist.Contains("Allow") Then
                             If existingRule.AccessControlType = AccessControlType.Allow Then
-                                NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
-                                currentFolderAcl.RemoveAccessRule(NMCrl)
+                                targetRule = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                currentFolderAcl.RemoveAccessRule(targetRule)
                                 blnRecheckInheritance = True
                             End If
                         ElseIf SelectedAceTypelist.Contains("Deny") Then
                             If existingRule.AccessControlType = AccessControlType.Deny Then
-                                NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
-                                currentFolderAcl.RemoveAccessRule(NMCrl)
+                                targetRule = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                currentFolderAcl.RemoveAccessRule(targetRule)
                                 blnRecheckInheritance = True
                             End If
                         End If
@@ -348,8 +348,8 @@ Partial Public Class PermissionManager
                         ' ReadAndExecute plus Synchronize, with ReadAndExecute selected, keeps
                         ' only Synchronize.
                         If existingRule.FileSystemRights = FileSystemRights.Synchronize Then
-                            NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, existingRule.FileSystemRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
-                            currentFolderAcl.RemoveAccessRuleAll(NMCrl)
+                            targetRule = New FileSystemAccessRule(existingRule.IdentityReference, existingRule.FileSystemRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                            currentFolderAcl.RemoveAccessRuleAll(targetRule)
                             blnRecheckInheritance = True
                         End If
                     End If

@@ -32,11 +32,11 @@ Partial Public Class PermissionManager
             ' Both flags may be set. The rights are first removed and written, and then the
             ' existing-permissions pass runs against the same path.
             If ReplaceNewPermissions Then
-                NMCrl = New System.Security.AccessControl.FileSystemAccessRule(rule.IdentityReference, rights, rule.InheritanceFlags, rule.PropagationFlags, rule.AccessControlType)
-                ' NMCrl repeats the identity, flags and control type of rule but carries the given
+                targetRule = New System.Security.AccessControl.FileSystemAccessRule(rule.IdentityReference, rights, rule.InheritanceFlags, rule.PropagationFlags, rule.AccessControlType)
+                ' targetRule repeats the identity, flags and control type of rule but carries the given
                 ' rights, so RemoveAccessRule targets that account's matching entry in acl with
                 ' those rights.
-                acl.RemoveAccessRule(NMCrl)
+                acl.RemoveAccessRule(targetRule)
                 idir.SetAccessControl(acl)
             End If
             If ReplaceExistPermissions Then
@@ -59,8 +59,8 @@ Partial Public Class PermissionManager
     Private Sub ReplaceAClEntriesinFiles(ByVal path As String, ByVal rights As FileSystemRights, ByVal acl As FileSecurity, ByVal rule As FileSystemAccessRule, ByVal ifile As IO.FileInfo, ByVal checkTrust As Boolean)
         Try
             If ReplaceNewPermissions Then
-                NMCrl = New System.Security.AccessControl.FileSystemAccessRule(rule.IdentityReference, rights, rule.InheritanceFlags, rule.PropagationFlags, rule.AccessControlType)
-                acl.RemoveAccessRule(NMCrl)
+                targetRule = New System.Security.AccessControl.FileSystemAccessRule(rule.IdentityReference, rights, rule.InheritanceFlags, rule.PropagationFlags, rule.AccessControlType)
+                acl.RemoveAccessRule(targetRule)
                 ifile.SetAccessControl(acl)
             End If
             If ReplaceExistPermissions Then
@@ -111,8 +111,8 @@ Partial Public Class PermissionManager
                     ' already hold the rights, the template rule and the directory ACL before it
                     ' is called. The new rule takes its rights from ks, and its inheritance,
                     ' propagation and control type from existingRule.
-                    NMCrl = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(cRFmT), ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
-                    currentFolderAcl.AddAccessRule(NMCrl)
+                    targetRule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(cRFmT), ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                    currentFolderAcl.AddAccessRule(targetRule)
                     ' Each account is written at once. This loop has no inner catch, so an
                     ' exception on one account stops the remaining accounts, while those already
                     ' written stay applied.
@@ -175,8 +175,8 @@ Partial Public Class PermissionManager
                     ' As in the directory version, ks, existingRule and currentFileAcl must already be filled
                     ' before this call. The rule added here copies the inheritance, propagation
                     ' and control type of existingRule.
-                    NMCrl = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(cRFmT), ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
-                    currentFileAcl.AddAccessRule(NMCrl)
+                    targetRule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(cRFmT), ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                    currentFileAcl.AddAccessRule(targetRule)
                     ' Each account is written at once, and an exception stops the remaining
                     ' accounts while earlier writes stay applied.
                     fileinfo.SetAccessControl(currentFileAcl)
@@ -245,12 +245,12 @@ Partial Public Class PermissionManager
                     End If
 
                     Try
-                        NMCrl = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(cRFmT), ks, kr, n5unu, kq)
+                        targetRule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(cRFmT), ks, kr, n5unu, kq)
                         ' AddAccessRule changes only the in-memory ACL, which keeps growing across
                         ' the loop. Each SetAccessControl writes the whole ACL, so a rule added
                         ' for an account whose write failed is carried again by the next account's
                         ' write.
-                        currentFolderAcl.AddAccessRule(NMCrl)
+                        currentFolderAcl.AddAccessRule(targetRule)
                         IDir.SetAccessControl(currentFolderAcl)
 
                     Catch ex As Exception
@@ -344,10 +344,10 @@ Partial Public Class PermissionManager
                         ' This uses the three-argument form, which sets no inheritance or
                         ' propagation flags. So kr and n5unu, read above, are not applied to
                         ' files.
-                        NMCrl = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(cRFmT), ks, kq)
+                        targetRule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(cRFmT), ks, kq)
                         ' currentFileAcl keeps growing across the loop in the same way, and each write
                         ' sends every rule added so far.
-                        currentFileAcl.AddAccessRule(NMCrl)
+                        currentFileAcl.AddAccessRule(targetRule)
                         iFile.SetAccessControl(currentFileAcl)
 
                     Catch ex As Exception

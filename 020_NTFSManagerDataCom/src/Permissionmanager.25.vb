@@ -287,19 +287,19 @@ Partial Public Class PermissionManager
                             ' rights all match, so only entries whose rights equal ks exactly are
                             ' removed. Example: ks = ReadAndExecute removes an entry with
                             ' ReadAndExecute but leaves one with Modify untouched.
-                            NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
-                            currentFolderAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
+                            targetRule = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                            currentFolderAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, targetRule, True)
                             blnRecheckInheritance = True
                         ElseIf SelectedAceTypelist.Contains("Allow") Then
                             If existingRule.AccessControlType = AccessControlType.Allow Then
-                                NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
-                                currentFolderAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
+                                targetRule = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                currentFolderAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, targetRule, True)
                                 blnRecheckInheritance = True
                             End If
                         ElseIf SelectedAceTypelist.Contains("Deny") Then
                             If existingRule.AccessControlType = AccessControlType.Deny Then
-                                NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
-                                currentFolderAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
+                                targetRule = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                currentFolderAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, targetRule, True)
                                 blnRecheckInheritance = True
                             End If
                         End If
@@ -396,19 +396,19 @@ Partial Public Class PermissionManager
                 Try
                     If existingRule.IsInherited = False And OrphanedSID.Contains(existingRule.IdentityReference.ToString) Then
                         If SelectedAceTypelist.Contains("Both") Then
-                            NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
-                            currentFileAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
+                            targetRule = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                            currentFileAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, targetRule, True)
                             blnRecheckInheritance = True
                         ElseIf SelectedAceTypelist.Contains("Allow") Then
                             If existingRule.AccessControlType = AccessControlType.Allow Then
-                                NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
-                                currentFileAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
+                                targetRule = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                currentFileAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, targetRule, True)
                                 blnRecheckInheritance = True
                             End If
                         ElseIf SelectedAceTypelist.Contains("Deny") Then
                             If existingRule.AccessControlType = AccessControlType.Deny Then
-                                NMCrl = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
-                                currentFileAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, NMCrl, True)
+                                targetRule = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                currentFileAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, targetRule, True)
                                 blnRecheckInheritance = True
                             End If
                         End If
