@@ -405,10 +405,10 @@ ErrorHandler:
             'Setting the status while changing the permission of the directory path
             SetStausTextnew(strPath, SelectedAccountname, "Updating the permissions...", String.Empty)
             'Getting the SID value for the current account 
-            cRFmT = SelectedAccountSid.ToString
+            currentAccountSid = SelectedAccountSid.ToString
             'In Multi-user
             For Each MultiIndex As Integer In lstSelectedIndex
-                Dim newAccessRule As FileSystemAccessRule = New FileSystemAccessRule(New SecurityIdentifier(cRFmT), CType(2032127, FileSystemRights), CType(Inheritenceflag, InheritanceFlags), CType(Propagationflag, PropagationFlags), CType(NTFSSecurityManagementSuiteCommon.mGlob.shareEnum.Shares(MultiIndex).AccessType, AccessControlType))
+                Dim newAccessRule As FileSystemAccessRule = New FileSystemAccessRule(New SecurityIdentifier(currentAccountSid), CType(2032127, FileSystemRights), CType(Inheritenceflag, InheritanceFlags), CType(Propagationflag, PropagationFlags), CType(NTFSSecurityManagementSuiteCommon.mGlob.shareEnum.Shares(MultiIndex).AccessType, AccessControlType))
                 ' The same SID is removed once for each selected index, each time with that
                 ' index's access type.
                 currentFolderAcl.RemoveAccessRule(newAccessRule)
@@ -448,10 +448,10 @@ ErrorHandler:
             'Setting the status while changing the permission of the file path
             SetStausTextnew(strPath, SelectedAccountname, "Updating the permissions...", String.Empty)
             'Getting the SID value for the current account 
-            cRFmT = SelectedAccountSid.ToString
+            currentAccountSid = SelectedAccountSid.ToString
             'In Multi-user
             For Each MultiIndex As Integer In lstSelectedIndex
-                Dim newAccessRule As FileSystemAccessRule = New FileSystemAccessRule(New SecurityIdentifier(cRFmT), CType(2032127, FileSystemRights), CType(Inheritenceflag, InheritanceFlags), CType(Propagationflag, PropagationFlags), CType(NTFSSecurityManagementSuiteCommon.mGlob.shareEnum.Shares(MultiIndex).AccessType, AccessControlType))
+                Dim newAccessRule As FileSystemAccessRule = New FileSystemAccessRule(New SecurityIdentifier(currentAccountSid), CType(2032127, FileSystemRights), CType(Inheritenceflag, InheritanceFlags), CType(Propagationflag, PropagationFlags), CType(NTFSSecurityManagementSuiteCommon.mGlob.shareEnum.Shares(MultiIndex).AccessType, AccessControlType))
                 ' The same SID is removed once for each selected index, each time with that
                 ' index's access type.
                 currentFileAcl.RemoveAccessRule(newAccessRule)
@@ -533,10 +533,10 @@ ErrorHandler:
             For Each store In SelectedAccounts
                 ku = store.Trim
                 SetStausTextnew(SharedFolder, ku, "Adding permissions for the selected accounts...", String.Empty)
-                cRFmT = GetSidValue(ku, SharedFolder)
+                currentAccountSid = GetSidValue(ku, SharedFolder)
                 ' An account whose SID cannot be resolved is reported and skipped, while the
                 ' remaining accounts are still added.
-                If cRFmT <> String.Empty Then ' Checking whether the sid value is aquired for the account
+                If currentAccountSid <> String.Empty Then ' Checking whether the sid value is aquired for the account
                     If CheckUserandShareDomainName(SharedFolder, ku) = False Then ' Checking whether the domains around the share path and the user account is equivalent
                         If CheckTrustedDomain(SharedFolder, ku) = False Then 'Checking whether a trust relationship exists between the domains
                             ' A domain mismatch without trust is only a warning.
@@ -546,7 +546,7 @@ ErrorHandler:
                         End If
                     End If
                     'Creating the access rule allowing the read and execute permission for the account
-                    Accessrule = New FileSystemAccessRule(New SecurityIdentifier(cRFmT), FileSystemRights.ReadAndExecute, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.None, AccessControlType.Allow)
+                    Accessrule = New FileSystemAccessRule(New SecurityIdentifier(currentAccountSid), FileSystemRights.ReadAndExecute, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.None, AccessControlType.Allow)
                     ' Rules collect in the in-memory descriptor. Nothing is written to disk
                     ' until the call after the loop.
                     currentFolderAcl.AddAccessRule(Accessrule)

@@ -21,7 +21,7 @@ Partial Public Class PermissionManager
     Private existingRule As FileSystemAccessRule
     Private ks As FileSystemRights
     Private targetRule As FileSystemAccessRule
-    Private cRFmT As String
+    Private currentAccountSid As String
     Private lo As String
 
 #Region "Folder Removal"
@@ -48,14 +48,14 @@ Partial Public Class PermissionManager
             For Each account As String In SelectedAccounts
                 ' An empty result means the account could not be resolved. It is reported and
                 ' skipped, and blnRecheckInheritance is still set so op runs.
-                cRFmT = GetSidValue(account, path)
-                If Not cRFmT = String.Empty Then
+                currentAccountSid = GetSidValue(account, path)
+                If Not currentAccountSid = String.Empty Then
                     ' Explicit rules only, with identities given as SIDs, so they can be compared
                     ' with the SID string from GetSidValue.
                     For Each existingRule In currentFolderAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                         Try
                             ' The SID match ignores case.
-                            If existingRule.IsInherited = False And String.Equals(cRFmT, existingRule.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) Then
+                            If existingRule.IsInherited = False And String.Equals(currentAccountSid, existingRule.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) Then
                                 ' The ace types are checked in the order Allow, Deny, Both. When
                                 ' the list holds more than one, only the first one found applies.
                                 If (SelectedAceTypelist.Contains("Allow")) Then
@@ -205,11 +205,11 @@ Partial Public Class PermissionManager
                 blnInheritanceEnabled = True
             End If
             For Each account As String In SelectedAccounts
-                cRFmT = GetSidValue(account, path)
-                If Not cRFmT = String.Empty Then
+                currentAccountSid = GetSidValue(account, path)
+                If Not currentAccountSid = String.Empty Then
                     For Each existingRule In currentFileAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                         Try
-                            If existingRule.IsInherited = False And String.Equals(cRFmT, existingRule.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) Then
+                            If existingRule.IsInherited = False And String.Equals(currentAccountSid, existingRule.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) Then
                                 If (SelectedAceTypelist.Contains("Allow")) Then
                                     If existingRule.AccessControlType = AccessControlType.Allow Then
                                         Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
@@ -456,12 +456,12 @@ Partial Public Class PermissionManager
                 blnInheritanceEnabled = True
             End If
             For Each account In SelectedAccounts
-                cRFmT = GetSidValue(account, path)
-                If Not cRFmT = String.Empty Then
+                currentAccountSid = GetSidValue(account, path)
+                If Not currentAccountSid = String.Empty Then
                     For Each existingRule In currentFolderAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                         Try
                             identityFailed = False
-                            If existingRule.IsInherited = False And String.Equals(cRFmT, existingRule.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) Then
+                            If existingRule.IsInherited = False And String.Equals(currentAccountSid, existingRule.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) Then
                                 Try
                                     ' For rules holding one of these three exact rights values, an
                                     ' exact-rights match is not used. RemoveAccessRuleAll removes

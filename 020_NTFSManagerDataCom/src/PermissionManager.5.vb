@@ -88,8 +88,8 @@ Partial Public Class PermissionManager
             For Each AccountorGroupName In SelectedAccounts
                 ' Identities are requested as SecurityIdentifier below, so this SID string can be
                 ' compared with them directly.
-                cRFmT = GetSidValue(AccountorGroupName, filePath)
-                If cRFmT <> String.Empty Then
+                currentAccountSid = GetSidValue(AccountorGroupName, filePath)
+                If currentAccountSid <> String.Empty Then
                     'Match the Access Rule for the File and Remove it
                     For Each existingRule In currentFileAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                         Try
@@ -97,7 +97,7 @@ Partial Public Class PermissionManager
                             ' The SID text is compared without regard to case. GetAccessRules
                             ' returns a separate collection, so removing rules from the security
                             ' object inside the loop does not disturb the iteration.
-                            If existingRule.IsInherited = False And String.Equals(cRFmT, existingRule.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) Then
+                            If existingRule.IsInherited = False And String.Equals(currentAccountSid, existingRule.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) Then
                                 targetRule = New FileSystemAccessRule(existingRule.IdentityReference, existingRule.FileSystemRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                 currentFileAcl.RemoveAccessRule(targetRule)
                                 blnRecheckInheritance = True

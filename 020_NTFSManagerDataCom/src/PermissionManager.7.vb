@@ -89,11 +89,11 @@ Partial Public Class PermissionManager
                 TempDir = VALUE.Trim()
                 '------------------------------------------------------------------------
                 SetStausTextnew(lo, TempDir, "Replacing selected accounts with the share's existing permissions...", "")
-                cRFmT = GetSidValue(TempDir, pathdir)
+                currentAccountSid = GetSidValue(TempDir, pathdir)
 
                 ' An empty SID means the account could not be resolved against this path. It is
                 ' recorded as an error and the loop moves on to the next account.
-                If cRFmT <> String.Empty Then
+                If currentAccountSid <> String.Empty Then
                     ' The trust check only records a warning, and the rule is still added for the
                     ' account. This warning is added without checking ErrorDescription for an
                     ' existing copy, so it can be listed more than once.
@@ -111,7 +111,7 @@ Partial Public Class PermissionManager
                     ' already hold the rights, the template rule and the directory ACL before it
                     ' is called. The new rule takes its rights from ks, and its inheritance,
                     ' propagation and control type from existingRule.
-                    targetRule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(cRFmT), ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                    targetRule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(currentAccountSid), ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                     currentFolderAcl.AddAccessRule(targetRule)
                     ' Each account is written at once. This loop has no inner catch, so an
                     ' exception on one account stops the remaining accounts, while those already
@@ -160,8 +160,8 @@ Partial Public Class PermissionManager
                 TempDir = VALUE.Trim()
                 '------------------------------------------------------------------------
                 SetStausTextnew(lo, TempDir, "Replacing selected accounts with the share's existing permissions...", "")
-                cRFmT = GetSidValue(TempDir, Filepath)
-                If cRFmT <> String.Empty Then
+                currentAccountSid = GetSidValue(TempDir, Filepath)
+                If currentAccountSid <> String.Empty Then
                     If checkTrust Then
                         If CheckUserandShareDomainName(Filepath, TempDir) = False Then
                             If CheckTrustedDomain(Filepath, TempDir) = False Then
@@ -175,7 +175,7 @@ Partial Public Class PermissionManager
                     ' As in the directory version, ks, existingRule and currentFileAcl must already be filled
                     ' before this call. The rule added here copies the inheritance, propagation
                     ' and control type of existingRule.
-                    targetRule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(cRFmT), ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                    targetRule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(currentAccountSid), ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                     currentFileAcl.AddAccessRule(targetRule)
                     ' Each account is written at once, and an exception stops the remaining
                     ' accounts while earlier writes stay applied.
@@ -230,8 +230,8 @@ Partial Public Class PermissionManager
                 TempDir = VALUE.Trim()
                 SetStausTextnew(GetPathNameFromUNCPath(path), TempDir, "Replacing permissions for the selected accounts...", "")
 
-                cRFmT = GetSidValue(TempDir, path)
-                If cRFmT <> String.Empty Then
+                currentAccountSid = GetSidValue(TempDir, path)
+                If currentAccountSid <> String.Empty Then
 
                     If checkTrust Then
                         If CheckUserandShareDomainName(path, TempDir) = False Then
@@ -245,7 +245,7 @@ Partial Public Class PermissionManager
                     End If
 
                     Try
-                        targetRule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(cRFmT), ks, kr, n5unu, kq)
+                        targetRule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(currentAccountSid), ks, kr, n5unu, kq)
                         ' AddAccessRule changes only the in-memory ACL, which keeps growing across
                         ' the loop. Each SetAccessControl writes the whole ACL, so a rule added
                         ' for an account whose write failed is carried again by the next account's
@@ -325,8 +325,8 @@ Partial Public Class PermissionManager
                 TempDir = VALUE.Trim()
                 SetStausTextnew(GetPathNameFromUNCPath(path), TempDir, "Replacing permissions for the selected accounts...", "")
 
-                cRFmT = GetSidValue(TempDir, path)
-                If cRFmT <> String.Empty Then
+                currentAccountSid = GetSidValue(TempDir, path)
+                If currentAccountSid <> String.Empty Then
 
                     If checkTrust Then
                         If CheckUserandShareDomainName(path, TempDir) = False Then
@@ -344,7 +344,7 @@ Partial Public Class PermissionManager
                         ' This uses the three-argument form, which sets no inheritance or
                         ' propagation flags. So kr and n5unu, read above, are not applied to
                         ' files.
-                        targetRule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(cRFmT), ks, kq)
+                        targetRule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(currentAccountSid), ks, kq)
                         ' currentFileAcl keeps growing across the loop in the same way, and each write
                         ' sends every rule added so far.
                         currentFileAcl.AddAccessRule(targetRule)

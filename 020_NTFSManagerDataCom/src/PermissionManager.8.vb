@@ -461,13 +461,13 @@ Partial Public Class PermissionManager
             ' both lists is matched against the rules twice.
             For Each strReplaceAccount In SelectedReplaceAccounts
                 SetStausTextnew(strPath, strReplaceAccount, "Collecting permissions report...", "")
-                cRFmT = GetSidValue(strReplaceAccount, strPath)
-                If cRFmT <> String.Empty Then
+                currentAccountSid = GetSidValue(strReplaceAccount, strPath)
+                If currentAccountSid <> String.Empty Then
                     For Each replaceRule As System.Security.AccessControl.FileSystemAccessRule In accessRules
                         ' The SID comparison ignores case. Every matching explicit rule gets
                         ' its own Ut3ad call, so an account with both an Allow and a Deny
                         ' entry on the folder gives two calls.
-                        If replaceRule.IsInherited = False And String.Equals(cRFmT, replaceRule.IdentityReference.ToString(), StringComparison.InvariantCultureIgnoreCase) Then
+                        If replaceRule.IsInherited = False And String.Equals(currentAccountSid, replaceRule.IdentityReference.ToString(), StringComparison.InvariantCultureIgnoreCase) Then
                             strRights = SeperateBasicandAdvancedPermission(replaceRule.FileSystemRights)
                             ju = GetApplyTo(replaceRule.InheritanceFlags, replaceRule.PropagationFlags, strPath)
                             strAccessType = replaceRule.AccessControlType.ToString()
@@ -488,10 +488,10 @@ Partial Public Class PermissionManager
                 End If
             Next
             For Each strAccount In SelectedAccounts
-                cRFmT = GetSidValue(strAccount, strPath)
-                If cRFmT <> String.Empty Then
+                currentAccountSid = GetSidValue(strAccount, strPath)
+                If currentAccountSid <> String.Empty Then
                     For Each accountRule As System.Security.AccessControl.FileSystemAccessRule In accessRules
-                        If accountRule.IsInherited = False And String.Equals(cRFmT, accountRule.IdentityReference.ToString(), StringComparison.InvariantCultureIgnoreCase) Then
+                        If accountRule.IsInherited = False And String.Equals(currentAccountSid, accountRule.IdentityReference.ToString(), StringComparison.InvariantCultureIgnoreCase) Then
                             strRights = SeperateBasicandAdvancedPermission(accountRule.FileSystemRights)
                             ju = GetApplyTo(accountRule.InheritanceFlags, accountRule.PropagationFlags, strPath)
                             strAccessType = accountRule.AccessControlType.ToString()
