@@ -19,7 +19,7 @@ Partial Public Class PermissionManager
     Private currentFolderAcl As DirectorySecurity
     Private currentFileAcl As FileSecurity
     Private existingRule As FileSystemAccessRule
-    Private ks As FileSystemRights
+    Private selectedPermissionRights As FileSystemRights
     Private targetRule As FileSystemAccessRule
     Private currentAccountSid As String
     Private lo As String
@@ -27,7 +27,7 @@ Partial Public Class PermissionManager
 #Region "Folder Removal"
 
     ''' <summary>
-    ''' Strips only the selected rights (ks) from the selected accounts' explicit rules on one
+    ''' Strips only the selected rights (selectedPermissionRights) from the selected accounts' explicit rules on one
     ''' folder. Failures are logged and collected without stopping the remaining accounts.
     ''' </summary>
     Private Sub RemoveDirectorySelectedAccounts(ByVal path As String)
@@ -35,7 +35,7 @@ Partial Public Class PermissionManager
             Dim dirInfo As DirectoryInfo = New DirectoryInfo(path)
             ' Computed once per folder and used as the rights mask for every partial removal
             ' below.
-            ks = CollectSelectedPermission()
+            selectedPermissionRights = CollectSelectedPermission()
             ' Only the Access section is read, so owner and audit entries are never part of what
             ' gets written back.
             currentFolderAcl = System.IO.Directory.GetAccessControl(path, AccessControlSections.Access)
@@ -62,9 +62,9 @@ Partial Public Class PermissionManager
                                     If existingRule.AccessControlType = AccessControlType.Allow Then
                                         ' The rule keeps the existing inheritance and propagation
                                         ' flags, so RemoveAccessRule matches this rule and clears
-                                        ' only the bits in ks, leaving the rule's other rights in
+                                        ' only the bits in selectedPermissionRights, leaving the rule's other rights in
                                         ' place.
-                                        Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                        Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                         currentFolderAcl.RemoveAccessRule(ruleToRemove)
                                         blnRecheckInheritance = True
                                         ' In the Allow and Deny modes only the first matching rule
@@ -73,7 +73,7 @@ Partial Public Class PermissionManager
                                     End If
                                 ElseIf (SelectedAceTypelist.Contains("Deny")) Then
                                     If existingRule.AccessControlType = AccessControlType.Deny Then
-                                        Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                        Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                         currentFolderAcl.RemoveAccessRule(ruleToRemove)
                                         blnRecheckInheritance = True
                                         Exit For
@@ -81,7 +81,7 @@ Partial Public Class PermissionManager
                                 ElseIf (SelectedAceTypelist.Contains("Both")) Then
                                     ' The Both mode does not exit early, so every explicit rule of
                                     ' the account is trimmed, Allow and Deny alike.
-                                    Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                    Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                     currentFolderAcl.RemoveAccessRule(ruleToRemove)
                                     blnRecheckInheritance = True
                                 End If
@@ -196,7 +196,7 @@ Partial Public Class PermissionManager
     Private Sub RemoveFileSelectedAccounts(ByVal path As String)
         Try
             Dim fileInfo As FileInfo = New FileInfo(path)
-            ks = CollectSelectedPermission()
+            selectedPermissionRights = CollectSelectedPermission()
             currentFileAcl = System.IO.File.GetAccessControl(path, AccessControlSections.Access)
             blnRecheckInheritance = False
             If currentFileAcl.AreAccessRulesProtected = True Then
@@ -212,20 +212,20 @@ Partial Public Class PermissionManager
                             If existingRule.IsInherited = False And String.Equals(currentAccountSid, existingRule.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) Then
                                 If (SelectedAceTypelist.Contains("Allow")) Then
                                     If existingRule.AccessControlType = AccessControlType.Allow Then
-                                        Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                        Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                         currentFileAcl.RemoveAccessRule(ruleToRemove)
                                         blnRecheckInheritance = True
                                         Exit For
                                     End If
                                 ElseIf (SelectedAceTypelist.Contains("Deny")) Then
                                     If existingRule.AccessControlType = AccessControlType.Deny Then
-                                        Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                        Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                         currentFileAcl.RemoveAccessRule(ruleToRemove)
                                         blnRecheckInheritance = True
                                         Exit For
                                     End If
                                 ElseIf (SelectedAceTypelist.Contains("Both")) Then
-                                    Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                    Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                     currentFileAcl.RemoveAccessRule(ruleToRemove)
                                     blnRecheckInheritance = True
                                 End If

@@ -293,7 +293,7 @@ Partial Public Class PermissionManager
         Try
             objDirInfo = New DirectoryInfo(strDirPath)
             ' Computed once per folder and applied to every matching entry.
-            ks = CollectSelectedPermission()
+            selectedPermissionRights = CollectSelectedPermission()
             currentFolderAcl = Directory.GetAccessControl(strDirPath, AccessControlSections.Access)
 
             blnRecheckInheritance = False
@@ -307,20 +307,20 @@ Partial Public Class PermissionManager
                     If existingRule.IsInherited = False Then
                         ' Both is tested first, so it overrides Allow or Deny in the same list.
                         If SelectedAceTypelist.Contains("Both") Then
-                            ' RemoveAccessRule takes away only the selected rights in ks. An entry
+                            ' RemoveAccessRule takes away only the selected rights in selectedPermissionRights. An entry
                             ' holding more than that keeps the rest.
-                            targetRule = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                            targetRule = New FileSystemAccessRule(existingRule.IdentityReference, selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                             currentFolderAcl.RemoveAccessRule(targetRule)
                             blnRecheckInheritance = True
                         ElseIf SelectedAceTypelist.Contains("Allow") Then
                             If existingRule.AccessControlType = AccessControlType.Allow Then
-                                targetRule = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                targetRule = New FileSystemAccessRule(existingRule.IdentityReference, selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                 currentFolderAcl.RemoveAccessRule(targetRule)
                                 blnRecheckInheritance = True
                             End If
                         ElseIf SelectedAceTypelist.Contains("Deny") Then
                             If existingRule.AccessControlType = AccessControlType.Deny Then
-                                targetRule = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                targetRule = New FileSystemAccessRule(existingRule.IdentityReference, selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                 currentFolderAcl.RemoveAccessRule(targetRule)
                                 blnRecheckInheritance = True
                             End If

@@ -107,11 +107,11 @@ Partial Public Class PermissionManager
                             End If
                         End If
                     End If
-                    ' This method reads ks, existingRule and currentFolderAcl but never sets them, so they must
+                    ' This method reads selectedPermissionRights, existingRule and currentFolderAcl but never sets them, so they must
                     ' already hold the rights, the template rule and the directory ACL before it
-                    ' is called. The new rule takes its rights from ks, and its inheritance,
+                    ' is called. The new rule takes its rights from selectedPermissionRights, and its inheritance,
                     ' propagation and control type from existingRule.
-                    targetRule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(currentAccountSid), ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                    targetRule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(currentAccountSid), selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                     currentFolderAcl.AddAccessRule(targetRule)
                     ' Each account is written at once. This loop has no inner catch, so an
                     ' exception on one account stops the remaining accounts, while those already
@@ -172,10 +172,10 @@ Partial Public Class PermissionManager
                             End If
                         End If
                     End If
-                    ' As in the directory version, ks, existingRule and currentFileAcl must already be filled
+                    ' As in the directory version, selectedPermissionRights, existingRule and currentFileAcl must already be filled
                     ' before this call. The rule added here copies the inheritance, propagation
                     ' and control type of existingRule.
-                    targetRule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(currentAccountSid), ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                    targetRule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(currentAccountSid), selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                     currentFileAcl.AddAccessRule(targetRule)
                     ' Each account is written at once, and an exception stops the remaining
                     ' accounts while earlier writes stay applied.
@@ -216,7 +216,7 @@ Partial Public Class PermissionManager
             kq = GetselectedAccessControlType()
             kr = GetselectedInheritenceflag()
             n5unu = GetselectedPropagationflag()
-            ks = CollectSelectedPermission()
+            selectedPermissionRights = CollectSelectedPermission()
 
             ' Only the Access section is loaded, so owner, group and audit entries are not read
             ' into currentFolderAcl.
@@ -245,7 +245,7 @@ Partial Public Class PermissionManager
                     End If
 
                     Try
-                        targetRule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(currentAccountSid), ks, kr, n5unu, kq)
+                        targetRule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(currentAccountSid), selectedPermissionRights, kr, n5unu, kq)
                         ' AddAccessRule changes only the in-memory ACL, which keeps growing across
                         ' the loop. Each SetAccessControl writes the whole ACL, so a rule added
                         ' for an account whose write failed is carried again by the next account's
@@ -313,7 +313,7 @@ Partial Public Class PermissionManager
             kq = GetselectedAccessControlType()
             kr = GetselectedInheritenceflag()
             n5unu = GetselectedPropagationflag()
-            ks = CollectSelectedPermission()
+            selectedPermissionRights = CollectSelectedPermission()
 
 
             currentFileAcl = File.GetAccessControl(path, AccessControlSections.Access)
@@ -344,7 +344,7 @@ Partial Public Class PermissionManager
                         ' This uses the three-argument form, which sets no inheritance or
                         ' propagation flags. So kr and n5unu, read above, are not applied to
                         ' files.
-                        targetRule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(currentAccountSid), ks, kq)
+                        targetRule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(currentAccountSid), selectedPermissionRights, kq)
                         ' currentFileAcl keeps growing across the loop in the same way, and each write
                         ' sends every rule added so far.
                         currentFileAcl.AddAccessRule(targetRule)

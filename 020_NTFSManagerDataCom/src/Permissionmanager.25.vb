@@ -79,7 +79,7 @@ Partial Public Class PermissionManager
             Dim MyFile As New System.IO.FileInfo(FileName)
             ' Rights are collected again for every file. The removal rule below carries these
             ' rights, not the entry's own.
-            ks = CollectSelectedPermission()
+            selectedPermissionRights = CollectSelectedPermission()
             ' Only the access rules are read here, not owner or audit data.
             currentFileAcl = File.GetAccessControl(FileName, AccessControlSections.Access)
             blnRecheckInheritance = False
@@ -103,22 +103,22 @@ Partial Public Class PermissionManager
                         If SelectedAceTypelist.Contains("Allow") Then
                             If existingRule.AccessControlType = AccessControlType.Allow Then
                                 ' The rule copies identity, flags and type from the entry and
-                                ' swaps in ks as rights. RemoveAccessRule then strips just those
+                                ' swaps in selectedPermissionRights as rights. RemoveAccessRule then strips just those
                                 ' rights bits from matching entries and keeps the rest. Example:
-                                ' an entry with Modify and ks = Write is left holding Modify minus
+                                ' an entry with Modify and selectedPermissionRights = Write is left holding Modify minus
                                 ' the Write bits.
-                                _Rule3 = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                _Rule3 = New FileSystemAccessRule(existingRule.IdentityReference, selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                 currentFileAcl.RemoveAccessRule(_Rule3)
                                 blnRecheckInheritance = True
                             End If
                         ElseIf SelectedAceTypelist.Contains("Deny") Then
                             If existingRule.AccessControlType = AccessControlType.Deny Then
-                                _Rule3 = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                _Rule3 = New FileSystemAccessRule(existingRule.IdentityReference, selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                 currentFileAcl.RemoveAccessRule(_Rule3)
                                 blnRecheckInheritance = True
                             End If
                         ElseIf SelectedAceTypelist.Contains("Both") Then
-                            _Rule3 = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                            _Rule3 = New FileSystemAccessRule(existingRule.IdentityReference, selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                             currentFileAcl.RemoveAccessRule(_Rule3)
                             blnRecheckInheritance = True
                         End If
@@ -269,7 +269,7 @@ Partial Public Class PermissionManager
         Try
             Dim MybyDirectoryrules As DirectoryInfo
             MybyDirectoryrules = New DirectoryInfo(path)
-            ks = CollectSelectedPermission()
+            selectedPermissionRights = CollectSelectedPermission()
             currentFolderAcl = Directory.GetAccessControl(path, AccessControlSections.Access)
             blnRecheckInheritance = False
             If currentFolderAcl.AreAccessRulesProtected Then
@@ -284,21 +284,21 @@ Partial Public Class PermissionManager
                         ' Allow and Deny entries alike.
                         If SelectedAceTypelist.Contains("Both") Then
                             ' RemoveSpecific removes an entry only when identity, type, flags and
-                            ' rights all match, so only entries whose rights equal ks exactly are
-                            ' removed. Example: ks = ReadAndExecute removes an entry with
+                            ' rights all match, so only entries whose rights equal selectedPermissionRights exactly are
+                            ' removed. Example: selectedPermissionRights = ReadAndExecute removes an entry with
                             ' ReadAndExecute but leaves one with Modify untouched.
-                            targetRule = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                            targetRule = New FileSystemAccessRule(existingRule.IdentityReference, selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                             currentFolderAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, targetRule, True)
                             blnRecheckInheritance = True
                         ElseIf SelectedAceTypelist.Contains("Allow") Then
                             If existingRule.AccessControlType = AccessControlType.Allow Then
-                                targetRule = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                targetRule = New FileSystemAccessRule(existingRule.IdentityReference, selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                 currentFolderAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, targetRule, True)
                                 blnRecheckInheritance = True
                             End If
                         ElseIf SelectedAceTypelist.Contains("Deny") Then
                             If existingRule.AccessControlType = AccessControlType.Deny Then
-                                targetRule = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                targetRule = New FileSystemAccessRule(existingRule.IdentityReference, selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                 currentFolderAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, targetRule, True)
                                 blnRecheckInheritance = True
                             End If
@@ -384,7 +384,7 @@ Partial Public Class PermissionManager
     Private Sub RemoveFileOrphandAccountwithExactPermission(ByVal FileName As String)
         Try
             Dim MyFile As New System.IO.FileInfo(FileName)
-            ks = CollectSelectedPermission()
+            selectedPermissionRights = CollectSelectedPermission()
             currentFileAcl = File.GetAccessControl(FileName, AccessControlSections.Access)
             blnRecheckInheritance = False
             If currentFileAcl.AreAccessRulesProtected Then
@@ -396,18 +396,18 @@ Partial Public Class PermissionManager
                 Try
                     If existingRule.IsInherited = False And OrphanedSID.Contains(existingRule.IdentityReference.ToString) Then
                         If SelectedAceTypelist.Contains("Both") Then
-                            targetRule = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                            targetRule = New FileSystemAccessRule(existingRule.IdentityReference, selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                             currentFileAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, targetRule, True)
                             blnRecheckInheritance = True
                         ElseIf SelectedAceTypelist.Contains("Allow") Then
                             If existingRule.AccessControlType = AccessControlType.Allow Then
-                                targetRule = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                targetRule = New FileSystemAccessRule(existingRule.IdentityReference, selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                 currentFileAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, targetRule, True)
                                 blnRecheckInheritance = True
                             End If
                         ElseIf SelectedAceTypelist.Contains("Deny") Then
                             If existingRule.AccessControlType = AccessControlType.Deny Then
-                                targetRule = New FileSystemAccessRule(existingRule.IdentityReference, ks, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
+                                targetRule = New FileSystemAccessRule(existingRule.IdentityReference, selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                 currentFileAcl.ModifyAccessRule(AccessControlModification.RemoveSpecific, targetRule, True)
                                 blnRecheckInheritance = True
                             End If
