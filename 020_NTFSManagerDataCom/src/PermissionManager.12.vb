@@ -183,7 +183,7 @@ Partial Public Class PermissionManager
     Public Sub RemoveInheritance()
         Try
             For Each lstr_keys As String In SharedFolderList
-                SetStausTextnew(ld, String.Empty, "Removing inheritance from this object's parent...", String.Empty)
+                SetStausTextnew(currentSharedPath, String.Empty, "Removing inheritance from this object's parent...", String.Empty)
                 RemoveSelectedShareInheritance(lstr_keys) 'This will remove the copy of the inheritance
             Next
         Catch ex As Exception
@@ -478,7 +478,7 @@ ErrorHandler:
 
 #Region "ModifierAccountstoRemove"
     Public Sub RemoveSelectedModifierAccountstoRemove()
-        lo = SharedFolder
+        statusRootPath = SharedFolder
         SetStausTextnew(SharedFolder, String.Empty, "Removing the selected account...", String.Empty)
         ' A path that exists as a directory never takes the file branch. This sub has no Try,
         ' so any exception goes to the caller.

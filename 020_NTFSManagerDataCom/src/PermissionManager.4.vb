@@ -22,7 +22,7 @@ Partial Public Class PermissionManager
     Private selectedPermissionRights As FileSystemRights
     Private targetRule As FileSystemAccessRule
     Private currentAccountSid As String
-    Private lo As String
+    Private statusRootPath As String
 
 #Region "Folder Removal"
 
@@ -138,11 +138,11 @@ Partial Public Class PermissionManager
         Dim subDirPath As String = String.Empty
         Try
             dirInfo = New DirectoryInfo(path)
-            SetStausTextnew(lo, path, "Removing the selected accounts with selected permissions...", "")
+            SetStausTextnew(statusRootPath, path, "Removing the selected accounts with selected permissions...", "")
             If dirInfo.GetDirectories().Count <> 0 Then
                 For Each subDir As DirectoryInfo In dirInfo.GetDirectories()
                     subDirPath = subDir.FullName
-                    SetStausTextnew(lo, subDirPath, "Removing the selected accounts with selected permissions...", "")
+                    SetStausTextnew(statusRootPath, subDirPath, "Removing the selected accounts with selected permissions...", "")
                     TraverseRemoveDirectorySelectedAccounts(subDirPath)
                 Next
                 ProcessDirectoryforRevokePermissions("RemoveDirectorySelectedAccounts", path)
@@ -166,13 +166,13 @@ Partial Public Class PermissionManager
         Dim dirInfo As DirectoryInfo = Nothing
         Try
             dirInfo = New DirectoryInfo(path)
-            SetStausTextnew(lo, path, "Removing the selected accounts with selected permissions...", "")
+            SetStausTextnew(statusRootPath, path, "Removing the selected accounts with selected permissions...", "")
             If dirInfo.GetDirectories().Count <> 0 Then
                 For Each subDir As DirectoryInfo In dirInfo.GetDirectories()
-                    SetStausTextnew(lo, subDir.FullName, "Removing the selected accounts with selected permissions...", "")
+                    SetStausTextnew(statusRootPath, subDir.FullName, "Removing the selected accounts with selected permissions...", "")
                     TraverseRemoveDirectorySelectedAccounts(subDir.FullName)
                 Next
-                SetStausTextnew(lo, path, "Removing the selected accounts with selected permissions...", "")
+                SetStausTextnew(statusRootPath, path, "Removing the selected accounts with selected permissions...", "")
                 ProcessDirectoryforRevokePermissions("RemoveDirectorySelectedAccounts", path)
             Else
                 ProcessDirectoryforRevokePermissions("RemoveDirectorySelectedAccounts", path)
@@ -286,8 +286,8 @@ Partial Public Class PermissionManager
             ' the remaining shared paths.
             For Each path In SharedFolderList
                 ' Kept for the status text shown by the nested walks.
-                lo = path
-                SetStausTextnew(lo, "", "Removing all existing explicit accounts...", "")
+                statusRootPath = path
+                SetStausTextnew(statusRootPath, "", "Removing all existing explicit accounts...", "")
                 If Directory.Exists(path) Then
                     ' The leaf, on-level, up-to-level and after-level modes are mutually exclusive
                     ' here. Leaf nodes win, and plain subfolder mode applies only when none is
@@ -344,7 +344,7 @@ Partial Public Class PermissionManager
         Try
             fpaths = Directory.GetFiles(path)
             For Each fpath In fpaths
-                SetStausTextnew(lo, fpath, "Removing all existing explicit accounts...", "")
+                SetStausTextnew(statusRootPath, fpath, "Removing all existing explicit accounts...", "")
                 RemoveallFileAccountwithoutpermissionSelection(fpath)
             Next
             dpaths = Directory.GetDirectories(path)
@@ -368,8 +368,8 @@ Partial Public Class PermissionManager
         Dim path As String
         Try
             For Each path In SharedFolderList
-                lo = path
-                SetStausTextnew(lo, "", "Removing the selected accounts...", "")
+                statusRootPath = path
+                SetStausTextnew(statusRootPath, "", "Removing the selected accounts...", "")
                 If Directory.Exists(path) Then
                     If ApplysubDir = True And ApplyLeafNodes = True Then
                         TraverseDirstoRevokeAccountfromLeafNodes("RemoveselectedDirAccountwithoutpermissionSelection", path, ApplysubFiles)
@@ -422,7 +422,7 @@ Partial Public Class PermissionManager
         Try
             fpaths = Directory.GetFiles(path)
             For Each fpath In fpaths
-                SetStausTextnew(lo, fpath, "Removing the selected accounts...", "")
+                SetStausTextnew(statusRootPath, fpath, "Removing the selected accounts...", "")
                 RemoveselectedfileAccountwithoutpermissionSelection(fpath)
             Next
             dpaths = Directory.GetDirectories(path)

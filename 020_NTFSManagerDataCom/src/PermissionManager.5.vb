@@ -14,15 +14,15 @@ Partial Public Class PermissionManager
         Try
             rootDir = New DirectoryInfo(strDirPath)
 
-            SetStausTextnew(lo, strDirPath, "Removing the selected accounts...", "")
+            SetStausTextnew(statusRootPath, strDirPath, "Removing the selected accounts...", "")
             If rootDir.GetDirectories.Count <> 0 Then
                 For Each dir As DirectoryInfo In rootDir.GetDirectories
                     subDirName = dir.FullName
 
-                    SetStausTextnew(lo, subDirName, "Removing the selected accounts...", "")
+                    SetStausTextnew(statusRootPath, subDirName, "Removing the selected accounts...", "")
                     TraverseRemoveselectedDirAccountwithoutpermissionSelection(subDirName)
                 Next
-                SetStausTextnew(lo, strDirPath, "Removing the selected accounts...", "")
+                SetStausTextnew(statusRootPath, strDirPath, "Removing the selected accounts...", "")
                 ' The string names the per-folder method in this class.
                 ProcessDirectoryforRevokePermissions("RemoveselectedDirAccountwithoutpermissionSelection", strDirPath)
             Else
@@ -46,13 +46,13 @@ Partial Public Class PermissionManager
         Dim rootDir As DirectoryInfo = Nothing
         rootDir = New DirectoryInfo(subDirName)
         Try
-            SetStausTextnew(lo, subDirName, "Removing the selected accounts...", "")
+            SetStausTextnew(statusRootPath, subDirName, "Removing the selected accounts...", "")
             If rootDir.GetDirectories.Count <> 0 Then
                 For Each dir As DirectoryInfo In rootDir.GetDirectories
-                    SetStausTextnew(lo, dir.FullName, "Removing the selected accounts...", "")
+                    SetStausTextnew(statusRootPath, dir.FullName, "Removing the selected accounts...", "")
                     TraverseRemoveselectedDirAccountwithoutpermissionSelection(dir.FullName)
                 Next
-                SetStausTextnew(lo, subDirName, "Removing the selected accounts...", "")
+                SetStausTextnew(statusRootPath, subDirName, "Removing the selected accounts...", "")
 
                 ProcessDirectoryforRevokePermissions("RemoveselectedDirAccountwithoutpermissionSelection", subDirName)
             Else
@@ -192,14 +192,14 @@ Partial Public Class PermissionManager
         Try
             rootDir = New DirectoryInfo(strDirPath)
 
-            SetStausTextnew(lo, strDirPath, "Removing all existing explicit accounts...", "")
+            SetStausTextnew(statusRootPath, strDirPath, "Removing all existing explicit accounts...", "")
             If rootDir.GetDirectories.Count <> 0 Then
                 For Each dir As DirectoryInfo In rootDir.GetDirectories
-                    SetStausTextnew(lo, subDirName, "Removing all existing explicit accounts...", "")
+                    SetStausTextnew(statusRootPath, subDirName, "Removing all existing explicit accounts...", "")
                     subDirName = dir.FullName
                     TraverseSubDirpath(subDirName)
                 Next
-                SetStausTextnew(lo, strDirPath, "Removing all existing explicit accounts...", "")
+                SetStausTextnew(statusRootPath, strDirPath, "Removing all existing explicit accounts...", "")
                 ProcessDirectoryforRevokePermissions("RemoveallDirAccountwithoutpermissionSelection", strDirPath)
             Else
                 ProcessDirectoryforRevokePermissions("RemoveallDirAccountwithoutpermissionSelection", strDirPath)
@@ -218,13 +218,13 @@ Partial Public Class PermissionManager
         Dim rootDir As DirectoryInfo = Nothing
         Try
             rootDir = New DirectoryInfo(strTraverseDirPath)
-            SetStausTextnew(lo, strTraverseDirPath, "Removing all existing explicit accounts...", "")
+            SetStausTextnew(statusRootPath, strTraverseDirPath, "Removing all existing explicit accounts...", "")
             If rootDir.GetDirectories.Count <> 0 Then
                 For Each dir As DirectoryInfo In rootDir.GetDirectories
-                    SetStausTextnew(lo, dir.FullName, "Removing all existing explicit accounts...", "")
+                    SetStausTextnew(statusRootPath, dir.FullName, "Removing all existing explicit accounts...", "")
                     TraverseSubDirpath(dir.FullName)
                 Next
-                SetStausTextnew(lo, strTraverseDirPath, "Removing all existing explicit accounts...", "")
+                SetStausTextnew(statusRootPath, strTraverseDirPath, "Removing all existing explicit accounts...", "")
                 ProcessDirectoryforRevokePermissions("RemoveallDirAccountwithoutpermissionSelection", strTraverseDirPath)
             Else
                 ProcessDirectoryforRevokePermissions("RemoveallDirAccountwithoutpermissionSelection", strTraverseDirPath)
@@ -375,14 +375,14 @@ Partial Public Class PermissionManager
         Dim subDirName As String = String.Empty
         Try
             rootDir = New DirectoryInfo(strDirPath)
-            SetStausTextnew(lo, strDirPath, "Removing all existing explicit accounts with the selected permissions...", "")
+            SetStausTextnew(statusRootPath, strDirPath, "Removing all existing explicit accounts with the selected permissions...", "")
             If rootDir.GetDirectories.Count <> 0 Then
                 For Each dir As DirectoryInfo In rootDir.GetDirectories
                     subDirName = dir.FullName
-                    SetStausTextnew(lo, strDirPath, "Removing all existing explicit accounts with the selected permissions...", "")
+                    SetStausTextnew(statusRootPath, strDirPath, "Removing all existing explicit accounts with the selected permissions...", "")
                     TraverseSubDirpathforRemoveDirAllAccounts(subDirName)
                 Next
-                SetStausTextnew(lo, strDirPath, "Removing all existing explicit accounts with the selected permissions...", "")
+                SetStausTextnew(statusRootPath, strDirPath, "Removing all existing explicit accounts with the selected permissions...", "")
                 ProcessDirectoryforRevokePermissions("RemoveDirectoryAllAccounts", strDirPath)
             Else
                 ProcessDirectoryforRevokePermissions("RemoveDirectoryAllAccounts", strDirPath)
@@ -402,13 +402,13 @@ Partial Public Class PermissionManager
         Dim rootDir As DirectoryInfo = Nothing
         Try
             rootDir = New DirectoryInfo(strTraverseDirPath)
-            SetStausTextnew(lo, strTraverseDirPath, "Removing all existing explicit accounts with the selected permissions...", "")
+            SetStausTextnew(statusRootPath, strTraverseDirPath, "Removing all existing explicit accounts with the selected permissions...", "")
             If rootDir.GetDirectories.Count <> 0 Then
                 For Each dir As DirectoryInfo In rootDir.GetDirectories
-                    SetStausTextnew(lo, dir.FullName, "Removing all existing explicit accounts with the selected permissions...", "")
+                    SetStausTextnew(statusRootPath, dir.FullName, "Removing all existing explicit accounts with the selected permissions...", "")
                     TraverseSubDirpathforRemoveDirAllAccounts(dir.FullName)
                 Next
-                SetStausTextnew(lo, strTraverseDirPath, "Removing all existing explicit accounts with the selected permissions...", "")
+                SetStausTextnew(statusRootPath, strTraverseDirPath, "Removing all existing explicit accounts with the selected permissions...", "")
                 ProcessDirectoryforRevokePermissions("RemoveDirectoryAllAccounts", strTraverseDirPath)
             Else
                 ProcessDirectoryforRevokePermissions("RemoveDirectoryAllAccounts", strTraverseDirPath)

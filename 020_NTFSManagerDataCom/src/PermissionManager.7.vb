@@ -19,7 +19,7 @@ Partial Public Class PermissionManager
     Private kq As AccessControlType
     Private kr As InheritanceFlags
     Private n5unu As PropagationFlags
-    Private ld As String
+    Private currentSharedPath As String
 
 #Region "Replace Permissions"
     ''' <summary>
@@ -88,7 +88,7 @@ Partial Public Class PermissionManager
             For Each VALUE In Me.SelectedAccounts
                 TempDir = VALUE.Trim()
                 '------------------------------------------------------------------------
-                SetStausTextnew(lo, TempDir, "Replacing selected accounts with the share's existing permissions...", "")
+                SetStausTextnew(statusRootPath, TempDir, "Replacing selected accounts with the share's existing permissions...", "")
                 currentAccountSid = GetSidValue(TempDir, pathdir)
 
                 ' An empty SID means the account could not be resolved against this path. It is
@@ -159,7 +159,7 @@ Partial Public Class PermissionManager
             For Each VALUE In Me.SelectedAccounts
                 TempDir = VALUE.Trim()
                 '------------------------------------------------------------------------
-                SetStausTextnew(lo, TempDir, "Replacing selected accounts with the share's existing permissions...", "")
+                SetStausTextnew(statusRootPath, TempDir, "Replacing selected accounts with the share's existing permissions...", "")
                 currentAccountSid = GetSidValue(TempDir, Filepath)
                 If currentAccountSid <> String.Empty Then
                     If checkTrust Then
@@ -478,11 +478,11 @@ Partial Public Class PermissionManager
             ' An exception anywhere in this loop stops the remaining shares. A share path that
             ' does not exist is skipped with no error recorded.
             For Each SharedFolder In SharedFolderList
-                ' ld and lo hold the current share root for the whole walk. lo is used as the
+                ' currentSharedPath and statusRootPath hold the current share root for the whole walk. statusRootPath is used as the
                 ' status label by this class's methods, including the replace methods.
-                ld = SharedFolder
-                lo = SharedFolder
-                SetStausTextnew(lo, "", "Collecting permissions report...", "")
+                currentSharedPath = SharedFolder
+                statusRootPath = SharedFolder
+                SetStausTextnew(statusRootPath, "", "Collecting permissions report...", "")
                 ' Existence is checked so that a removed or unreachable share is skipped instead
                 ' of raising.
                 If IO.Directory.Exists(SharedFolder) Then
@@ -522,7 +522,7 @@ Partial Public Class PermissionManager
             LooppermNEwForshareSubnodes(path, IncludeDescendants)
             For Each dir In FrmDirs
                 Fp = dir.FullName
-                SetStausTextnew(lo, Fp, "Collecting permissions report...", "")
+                SetStausTextnew(statusRootPath, Fp, "Collecting permissions report...", "")
                 btnCollectSelectedpathDirPermissions(Fp)
                 ' Recursion goes into every subfolder whatever IncludeDescendants is, and the flag
                 ' is only passed on. Depth follows folder depth. An exception inside a nested call

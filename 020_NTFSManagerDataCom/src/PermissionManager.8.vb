@@ -26,45 +26,45 @@ Partial Public Class PermissionManager
     Public Sub SearchselectedReplaceAccountpathPermissions(ByVal ApplySubDir As Boolean, ByVal ApplysubFiles As Boolean, ByVal ReplaceLeafNodes As Boolean)
         Try
             ZapReplaceDataTable()
-            ' ld and lo are fields. lo keeps the current root path because the subfolder and
+            ' currentSharedPath and statusRootPath are fields. statusRootPath keeps the current root path because the subfolder and
             ' file walks pass it as the first status argument.
-            For Each ld In SharedFolderList
-                lo = ld
-                SetStausTextnew(lo, "", "Collecting permissions report...", "")
-                If System.IO.Directory.Exists(ld) = True Then
+            For Each currentSharedPath In SharedFolderList
+                statusRootPath = currentSharedPath
+                SetStausTextnew(statusRootPath, "", "Collecting permissions report...", "")
+                If System.IO.Directory.Exists(currentSharedPath) = True Then
 
                     ' The first true flag wins. ReplaceLeafNodes overrides the three level
                     ' modes, and ApplySubDir applies only when none of them is set.
                     If ReplaceLeafNodes = True Then
-                        CollectSelectedReplaceAccountPermissionsforReplaceLeafNodes(ld, ApplysubFiles)
+                        CollectSelectedReplaceAccountPermissionsforReplaceLeafNodes(currentSharedPath, ApplysubFiles)
                     ElseIf ReplaceonNlevel = True Then
-                        CollectSelectedReplaceAccountPermissionsforOnlyonNthlevel(ld, ApplysubFiles)
+                        CollectSelectedReplaceAccountPermissionsforOnlyonNthlevel(currentSharedPath, ApplysubFiles)
                     ElseIf ReplaceUptoNlevel = True Then
-                        CollectSelectedReplaceAccountPermissionsforSpecificLevel(ld, ApplysubFiles)
+                        CollectSelectedReplaceAccountPermissionsforSpecificLevel(currentSharedPath, ApplysubFiles)
                     ElseIf ReplaceafterNlevel = True Then
-                        CollectSelectedReplaceAccountPermissionsforAfterNthlevel(ld, ApplysubFiles)
+                        CollectSelectedReplaceAccountPermissionsforAfterNthlevel(currentSharedPath, ApplysubFiles)
                     ElseIf ApplySubDir = True Then
-                        CollectSelectedReplaceAccountDirPermissionswithSubdir(ld)
+                        CollectSelectedReplaceAccountDirPermissionswithSubdir(currentSharedPath)
                     End If
                     ' The level modes handle files themselves, so this full file walk from the
                     ' root runs only when none of them is set. It does not depend on
                     ' ApplySubDir.
                     If ApplysubFiles And ReplaceafterNlevel = False And ReplaceUptoNlevel = False And ReplaceonNlevel = False And ReplaceLeafNodes = False Then
-                        CollectSelectedReplaceAccountFilePermissionswithSubfiles(ld)
+                        CollectSelectedReplaceAccountFilePermissionswithSubfiles(currentSharedPath)
                     End If
                     ' The root folder is always reported here, without the name pattern
                     ' filter.
-                    CollectSelectedReplaceAccountDirPermissions(ld)
-                ElseIf System.IO.File.Exists(ld) = True Then
-                    CollectSelectedReplaceAccountFilePermissions(ld)
+                    CollectSelectedReplaceAccountDirPermissions(currentSharedPath)
+                ElseIf System.IO.File.Exists(currentSharedPath) = True Then
+                    CollectSelectedReplaceAccountFilePermissions(currentSharedPath)
                 Else
                     ' The missing-path message is added to ErrorDescription once but written
                     ' to the log on every occurrence.
                     IsErrorFreeStatus = False
-                    If ErrorDescription.Contains(ld & " not found") = False Then
-                        ErrorDescription.Add(ld & " not found")
+                    If ErrorDescription.Contains(currentSharedPath & " not found") = False Then
+                        ErrorDescription.Add(currentSharedPath & " not found")
                     End If
-                    mGlob.WriteToLog(Err.Number, ld & " not found", "DataCom-Permission Manager", "SearchselectedReplaceAccountpathPermissions")
+                    mGlob.WriteToLog(Err.Number, currentSharedPath & " not found", "DataCom-Permission Manager", "SearchselectedReplaceAccountpathPermissions")
                 End If
             Next
         Catch ex As Exception
@@ -335,11 +335,11 @@ Partial Public Class PermissionManager
         strSubPath = String.Empty
         Try
             dirInfo = New System.IO.DirectoryInfo(strPath)
-            SetStausTextnew(lo, strPath, "Collecting permissions report...", "")
+            SetStausTextnew(statusRootPath, strPath, "Collecting permissions report...", "")
             If dirInfo.GetDirectories.Count <> 0 Then
                 For Each subDirInfo In dirInfo.GetDirectories
                     strSubPath = subDirInfo.FullName
-                    SetStausTextnew(lo, strSubPath, "Collecting permissions report...", "")
+                    SetStausTextnew(statusRootPath, strSubPath, "Collecting permissions report...", "")
                     TraversetoCollectSelectedReplaceAccountDir(strSubPath)
                 Next
             Else
@@ -401,13 +401,13 @@ Partial Public Class PermissionManager
         strSubPath = String.Empty
         Try
             dirInfo = New System.IO.DirectoryInfo(strPath)
-            SetStausTextnew(lo, strPath, "Collecting permissions report...", "")
+            SetStausTextnew(statusRootPath, strPath, "Collecting permissions report...", "")
             If dirInfo.GetDirectories.Count <> 0 Then
                 CheckPatternAndExportPermissions(strPath)
 
                 For Each subDirInfo In dirInfo.GetDirectories
                     strSubPath = subDirInfo.FullName
-                    SetStausTextnew(lo, strSubPath, "Collecting permissions report...", "")
+                    SetStausTextnew(statusRootPath, strSubPath, "Collecting permissions report...", "")
                     TraversetoCollectSelectedReplaceAccountDir(strSubPath)
                 Next
             Else
@@ -530,7 +530,7 @@ Partial Public Class PermissionManager
         Try
             filePaths = Directory.GetFiles(strPath)
             For Each filePath In filePaths
-                SetStausTextnew(lo, filePath, "Collecting permissions report...", "")
+                SetStausTextnew(statusRootPath, filePath, "Collecting permissions report...", "")
                 CollectSelectedReplaceAccountFilePermissions(filePath)
             Next
             subDirectories = Directory.GetDirectories(strPath)

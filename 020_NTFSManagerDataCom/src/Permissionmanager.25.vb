@@ -15,14 +15,14 @@ Partial Public Class PermissionManager
         Dim strExtractedPath As String = String.Empty
         Try
             objDir = New DirectoryInfo(path)
-            SetStausTextnew(lo, path, "Removing the selected accounts with selected permissions...", "")
+            SetStausTextnew(statusRootPath, path, "Removing the selected accounts with selected permissions...", "")
             ' Both branches end by applying security to this folder. The count only decides
             ' whether subfolders are visited first. Subfolders are always finished before their
             ' parent.
             If objDir.GetDirectories.Count <> 0 Then
                 For Each oDir As DirectoryInfo In objDir.GetDirectories
                     strExtractedPath = oDir.FullName
-                    SetStausTextnew(lo, strExtractedPath, "Removing the selected accounts with selected permissions...", "")
+                    SetStausTextnew(statusRootPath, strExtractedPath, "Removing the selected accounts with selected permissions...", "")
                     TraverseRemoveDirectoryOrphandAccountswithApplySubDir(strExtractedPath)
                 Next
                 ProcessDirectoryforRevokePermissions("RemoveDirectoryOrphanedAccounts", path)
@@ -47,16 +47,16 @@ Partial Public Class PermissionManager
         Dim objDir As DirectoryInfo = Nothing
         Try
             objDir = New DirectoryInfo(SharedFolders)
-            SetStausTextnew(lo, SharedFolders, "Removing the selected accounts with selected permissions...", "")
+            SetStausTextnew(statusRootPath, SharedFolders, "Removing the selected accounts with selected permissions...", "")
             ' A failure inside a child's traversal is caught in that child's call, so its siblings
             ' and this folder are still processed. Only a failure listing this folder's own
             ' subfolders skips it.
             If objDir.GetDirectories.Count <> 0 Then
                 For Each oDir As DirectoryInfo In objDir.GetDirectories
-                    SetStausTextnew(lo, oDir.FullName, "Removing the selected accounts with selected permissions...", "")
+                    SetStausTextnew(statusRootPath, oDir.FullName, "Removing the selected accounts with selected permissions...", "")
                     TraverseRemoveDirectoryOrphandAccountswithApplySubDir(oDir.FullName)
                 Next
-                SetStausTextnew(lo, SharedFolders, "Removing the selected accounts with selected permissions...", "")
+                SetStausTextnew(statusRootPath, SharedFolders, "Removing the selected accounts with selected permissions...", "")
                 ProcessDirectoryforRevokePermissions("RemoveDirectoryOrphanedAccounts", SharedFolders)
             Else
                 ProcessDirectoryforRevokePermissions("RemoveDirectoryOrphanedAccounts", SharedFolders)
@@ -177,7 +177,7 @@ Partial Public Class PermissionManager
             files = Directory.GetFiles(strSharedfolders)
             ' First, process all the files directly under this folder
             For Each strFile In files
-                SetStausTextnew(lo, strFile, "Removing the selected accounts with selected permissions...", "")
+                SetStausTextnew(statusRootPath, strFile, "Removing the selected accounts with selected permissions...", "")
                 RemoveFileOrphandAccountswithApplySubDir(strFile)
             Next strFile
             ' Now find all the subdirectories under this directory.
@@ -205,51 +205,51 @@ Partial Public Class PermissionManager
     Public Sub RemoveOrphandAccountwithExactPermission(ByVal ApplysubDir As Boolean, ByVal ApplysubFiles As Boolean, ByVal ApplyLeafNodes As Boolean)
         Try
 
-            ' ld and lo are set per entry. lo stays the top-level path shown in every status
+            ' currentSharedPath and statusRootPath are set per entry. statusRootPath stays the top-level path shown in every status
             ' update from the nested calls.
             For Each Folders As String In SharedFolderList
-                ld = Folders
-                lo = ld
-                SetStausTextnew(lo, "", "Removing the selected accounts with the selected permissions...", "")
-                If Directory.Exists(ld) Then
+                currentSharedPath = Folders
+                statusRootPath = currentSharedPath
+                SetStausTextnew(statusRootPath, "", "Removing the selected accounts with the selected permissions...", "")
+                If Directory.Exists(currentSharedPath) Then
                     ' The modes are tried in this order and only the first applies. ApplyLeafNodes
                     ' takes precedence over the N-level flags, which are class members rather than
                     ' parameters. Without ApplysubDir no subfolder pass runs.
                     If ApplysubDir And ApplyLeafNodes Then
-                        TraverseDirstoRevokeAccountfromLeafNodes("RemoveDirectoryOrphanedAccountswithExactMatch", ld, ApplysubFiles)
+                        TraverseDirstoRevokeAccountfromLeafNodes("RemoveDirectoryOrphanedAccountswithExactMatch", currentSharedPath, ApplysubFiles)
                     ElseIf ApplysubDir And ApplyonNlevel Then
-                        TraverseFoldersonSpecificLeveltoRevokeAccount("RemoveDirectoryOrphanedAccountswithExactMatch", ld, ApplysubFiles)
+                        TraverseFoldersonSpecificLeveltoRevokeAccount("RemoveDirectoryOrphanedAccountswithExactMatch", currentSharedPath, ApplysubFiles)
                     ElseIf ApplysubDir And ApplyUptoNlevel Then
-                        TraverseShareforSpecificleveltoRevokeAccount("RemoveDirectoryOrphanedAccountswithExactMatch", ld, ApplysubFiles)
+                        TraverseShareforSpecificleveltoRevokeAccount("RemoveDirectoryOrphanedAccountswithExactMatch", currentSharedPath, ApplysubFiles)
                     ElseIf ApplysubDir And ApplyafterNlevel Then
-                        TraverseFoldersAfterNthleveltoRevokeAccount("RemoveDirectoryOrphanedAccountswithExactMatch", ld, ApplysubFiles)
+                        TraverseFoldersAfterNthleveltoRevokeAccount("RemoveDirectoryOrphanedAccountswithExactMatch", currentSharedPath, ApplysubFiles)
                     ElseIf ApplysubDir Then
-                        RemoveDirectoryOrphandAccountswithApplySubDirwithExactMatch(ld)
+                        RemoveDirectoryOrphandAccountswithApplySubDirwithExactMatch(currentSharedPath)
                     End If
 
                     ' Level modes receive ApplysubFiles themselves, so this call is made only when
                     ' no level mode is selected.
                     If ApplysubFiles And Not ApplyafterNlevel And Not ApplyUptoNlevel And Not ApplyonNlevel And Not ApplyLeafNodes Then
-                        ProcessDirectoryforRevokePermissions("RemoveDirectoryOrphanedAccountswithExactMatch", ld)
+                        ProcessDirectoryforRevokePermissions("RemoveDirectoryOrphanedAccountswithExactMatch", currentSharedPath)
                     End If
                     ' The top folder's own entries are always handled here, after any subfolder
                     ' pass.
-                    RemoveDirectoryOrphandAccountwithExactPermission(ld)
+                    RemoveDirectoryOrphandAccountwithExactPermission(currentSharedPath)
                     ' This walks every file in the whole tree whenever ApplysubFiles is set,
                     ' whatever level mode was chosen.
                     If ApplysubFiles Then
-                        RemoveFileOrphandAccountswithApplySubFileswithExactMatch(ld)
+                        RemoveFileOrphandAccountswithApplySubFileswithExactMatch(currentSharedPath)
                     End If
-                ElseIf System.IO.File.Exists(ld) Then
-                    RemoveFileOrphandAccountwithExactPermission(ld)
+                ElseIf System.IO.File.Exists(currentSharedPath) Then
+                    RemoveFileOrphandAccountwithExactPermission(currentSharedPath)
                 Else
                     ' A path that is neither a folder nor a file is recorded as not found, and the
                     ' loop continues with the next entry.
                     IsErrorFreeStatus = False
-                    If Not ErrorDescription.Contains(ld & " not found") Then
-                        ErrorDescription.Add(ld & " not found")
+                    If Not ErrorDescription.Contains(currentSharedPath & " not found") Then
+                        ErrorDescription.Add(currentSharedPath & " not found")
                     End If
-                    WriteToLog(Err.Number, ld & " not found", "DataCom-Permission Manager", "RemoveOrphandAccountwithExactPermission")
+                    WriteToLog(Err.Number, currentSharedPath & " not found", "DataCom-Permission Manager", "RemoveOrphandAccountwithExactPermission")
                 End If
             Next
         Catch ex As Exception
@@ -338,14 +338,14 @@ Partial Public Class PermissionManager
             Dim MybyDirectoryrules As DirectoryInfo = Nothing
             Dim strExtractedPath As String = String.Empty
             MybyDirectoryrules = New DirectoryInfo(Path)
-            SetStausTextnew(lo, Path, "Removing the selected accounts with the selected permissions...", "")
+            SetStausTextnew(statusRootPath, Path, "Removing the selected accounts with the selected permissions...", "")
             If MybyDirectoryrules.GetDirectories.Count <> 0 Then
                 For Each oDir As DirectoryInfo In MybyDirectoryrules.GetDirectories
                     strExtractedPath = oDir.FullName
-                    SetStausTextnew(lo, strExtractedPath, "Removing the selected accounts with the selected permissions...", "")
+                    SetStausTextnew(statusRootPath, strExtractedPath, "Removing the selected accounts with the selected permissions...", "")
                     TraverseRemoveDirectoryOrphandAccountswithApplySubDirwithExactMatch(strExtractedPath)
                 Next
-                SetStausTextnew(lo, Path, "Removing the selected accounts with the selected permissions...", "")
+                SetStausTextnew(statusRootPath, Path, "Removing the selected accounts with the selected permissions...", "")
                 ProcessDirectoryforRevokePermissions("RemoveDirectoryOrphanedAccountswithExactMatch", Path)
             Else
                 ProcessDirectoryforRevokePermissions("RemoveDirectoryOrphanedAccountswithExactMatch", Path)
@@ -362,13 +362,13 @@ Partial Public Class PermissionManager
         Dim objDir As DirectoryInfo = Nothing
         Try
             objDir = New DirectoryInfo(SharedFolders)
-            SetStausTextnew(lo, SharedFolders, "Removing the selected accounts with the selected permissions...", "")
+            SetStausTextnew(statusRootPath, SharedFolders, "Removing the selected accounts with the selected permissions...", "")
             If objDir.GetDirectories.Count <> 0 Then
                 For Each oDir As DirectoryInfo In objDir.GetDirectories
-                    SetStausTextnew(lo, oDir.FullName, "Removing the selected accounts with the selected permissions...", "")
+                    SetStausTextnew(statusRootPath, oDir.FullName, "Removing the selected accounts with the selected permissions...", "")
                     TraverseRemoveDirectoryOrphandAccountswithApplySubDirwithExactMatch(oDir.FullName)
                 Next
-                SetStausTextnew(lo, SharedFolders, "Removing the selected accounts with the selected permissions...", "")
+                SetStausTextnew(statusRootPath, SharedFolders, "Removing the selected accounts with the selected permissions...", "")
                 ProcessDirectoryforRevokePermissions("RemoveDirectoryOrphanedAccountswithExactMatch", SharedFolders)
             Else
                 ProcessDirectoryforRevokePermissions("RemoveDirectoryOrphanedAccountswithExactMatch", SharedFolders)
@@ -448,7 +448,7 @@ Partial Public Class PermissionManager
             files = Directory.GetFiles(strSharedfolders)
             ' First, process all the files directly under this folder
             For Each strFile In files
-                SetStausTextnew(lo, strFile, "Removing the selected accounts with the selected permissions...", "")
+                SetStausTextnew(statusRootPath, strFile, "Removing the selected accounts with the selected permissions...", "")
                 RemoveFileOrphandAccountwithExactPermission(strFile)
             Next strFile
             ' Now find all the subdirectories under this directory.
@@ -477,40 +477,40 @@ Partial Public Class PermissionManager
             ' This runs once, before any path is searched.
             ZapDataTable()
             For Each Folders As String In SharedFolderList
-                ld = Folders
-                lo = ld
-                SetStausTextnew(lo, "", "Collecting permissions report...", "")
-                If Directory.Exists(ld) Then
+                currentSharedPath = Folders
+                statusRootPath = currentSharedPath
+                SetStausTextnew(statusRootPath, "", "Collecting permissions report...", "")
+                If Directory.Exists(currentSharedPath) Then
                     ' Unlike removal, the level modes here do not depend on ApplySubDir.
                     ' ApplySubDir is used only when no level mode is set.
                     If ApplyLeafNodes Then
-                        TraverseDirstoCollectRevokeAccountfromLeafNodes(ld, strTaskName, ApplysubFiles)
+                        TraverseDirstoCollectRevokeAccountfromLeafNodes(currentSharedPath, strTaskName, ApplysubFiles)
                     ElseIf ApplyonNlevel Then
-                        TraverseSharetoNthleveltoCollectRevokeAccounts(ld, strTaskName, ApplysubFiles)
+                        TraverseSharetoNthleveltoCollectRevokeAccounts(currentSharedPath, strTaskName, ApplysubFiles)
                     ElseIf ApplyUptoNlevel Then
-                        TraverseShareforSpecificleveltoCollectRevokeAccount(ld, strTaskName, ApplysubFiles)
+                        TraverseShareforSpecificleveltoCollectRevokeAccount(currentSharedPath, strTaskName, ApplysubFiles)
                     ElseIf ApplyafterNlevel Then
-                        TraverseSharesAfterNthleveltoCollectRevokeAccount(ld, strTaskName, ApplysubFiles)
+                        TraverseSharesAfterNthleveltoCollectRevokeAccount(currentSharedPath, strTaskName, ApplysubFiles)
                     ElseIf ApplySubDir Then
-                        ProcessOrphanedAccountDirPermissionswithSubdir(ld)
+                        ProcessOrphanedAccountDirPermissionswithSubdir(currentSharedPath)
                     End If
 
                     ' With a level mode set, files go through SearchOrphandAccountwithApplySubDir
                     ' instead of the search without subfolders.
                     If ApplysubFiles And Not ApplyafterNlevel And Not ApplyUptoNlevel And Not ApplyonNlevel And Not ApplyLeafNodes Then
-                        TraverseFilestoRevokeAccount(ld, strTaskName)
+                        TraverseFilestoRevokeAccount(currentSharedPath, strTaskName)
                     ElseIf ApplysubFiles Then
-                        ProcessOrphanedAccountFilePermissionswithSubfiles(ld)
+                        ProcessOrphanedAccountFilePermissionswithSubfiles(currentSharedPath)
                     End If
-                    ProcessOrphanedAccountDirPermission(ld)
-                ElseIf System.IO.File.Exists(ld) Then
-                    ProcessOrphanedAccountFilePermission(ld)
+                    ProcessOrphanedAccountDirPermission(currentSharedPath)
+                ElseIf System.IO.File.Exists(currentSharedPath) Then
+                    ProcessOrphanedAccountFilePermission(currentSharedPath)
                 Else
                     IsErrorFreeStatus = False
                     ' This entry is added without the duplicate check used elsewhere, so a path
                     ' listed twice is reported twice.
-                    ErrorDescription.Add(ld & " not found")
-                    WriteToLog(Err.Number, ld & " not found", "DataCom-Permission Manager", "SearchOrphanedAccountpathPermissions")
+                    ErrorDescription.Add(currentSharedPath & " not found")
+                    WriteToLog(Err.Number, currentSharedPath & " not found", "DataCom-Permission Manager", "SearchOrphanedAccountpathPermissions")
                 End If
             Next
         Catch ex As Exception
