@@ -16,9 +16,9 @@ Imports Microsoft.VisualBasic
 
 Partial Public Class PermissionManager
 
-    Private kq As AccessControlType
-    Private kr As InheritanceFlags
-    Private n5unu As PropagationFlags
+    Private replaceAccessType As AccessControlType
+    Private replaceInheritanceFlags As InheritanceFlags
+    Private replacePropagationFlags As PropagationFlags
     Private currentSharedPath As String
 
 #Region "Replace Permissions"
@@ -213,9 +213,9 @@ Partial Public Class PermissionManager
         Try
             Dim IDir As New IO.DirectoryInfo(path)
 
-            kq = GetselectedAccessControlType()
-            kr = GetselectedInheritenceflag()
-            n5unu = GetselectedPropagationflag()
+            replaceAccessType = GetselectedAccessControlType()
+            replaceInheritanceFlags = GetselectedInheritenceflag()
+            replacePropagationFlags = GetselectedPropagationflag()
             selectedPermissionRights = CollectSelectedPermission()
 
             ' Only the Access section is loaded, so owner, group and audit entries are not read
@@ -245,7 +245,7 @@ Partial Public Class PermissionManager
                     End If
 
                     Try
-                        targetRule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(currentAccountSid), selectedPermissionRights, kr, n5unu, kq)
+                        targetRule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(currentAccountSid), selectedPermissionRights, replaceInheritanceFlags, replacePropagationFlags, replaceAccessType)
                         ' AddAccessRule changes only the in-memory ACL, which keeps growing across
                         ' the loop. Each SetAccessControl writes the whole ACL, so a rule added
                         ' for an account whose write failed is carried again by the next account's
@@ -310,9 +310,9 @@ Partial Public Class PermissionManager
 
             Dim iFile As New IO.FileInfo(path)
 
-            kq = GetselectedAccessControlType()
-            kr = GetselectedInheritenceflag()
-            n5unu = GetselectedPropagationflag()
+            replaceAccessType = GetselectedAccessControlType()
+            replaceInheritanceFlags = GetselectedInheritenceflag()
+            replacePropagationFlags = GetselectedPropagationflag()
             selectedPermissionRights = CollectSelectedPermission()
 
 
@@ -342,9 +342,9 @@ Partial Public Class PermissionManager
                     Try
 
                         ' This uses the three-argument form, which sets no inheritance or
-                        ' propagation flags. So kr and n5unu, read above, are not applied to
+                        ' propagation flags. So replaceInheritanceFlags and replacePropagationFlags, read above, are not applied to
                         ' files.
-                        targetRule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(currentAccountSid), selectedPermissionRights, kq)
+                        targetRule = New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(currentAccountSid), selectedPermissionRights, replaceAccessType)
                         ' currentFileAcl keeps growing across the loop in the same way, and each write
                         ' sends every rule added so far.
                         currentFileAcl.AddAccessRule(targetRule)
