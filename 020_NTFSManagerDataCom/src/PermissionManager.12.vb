@@ -8,9 +8,9 @@ Imports NTFSSecurityManagementSuiteCommon.CollectorInterOpService
 
 Partial Public Class PermissionManager
 
-    Private ko As DirectorySecurity
-    Private fpE As DirectoryInfo
-    Private kp As FileInfo
+    Private storedFolderAcl As DirectorySecurity
+    Private targetFolderInfo As DirectoryInfo
+    Private targetFileInfo As FileInfo
     Private ku As String                          'to store the modifier name value
     ''' <summary>
     ''' The collection is rebuilt on every GetSharesFromHost call.
@@ -136,10 +136,10 @@ Partial Public Class PermissionManager
                         Directory.SetAccessControl(lstr_keys, currentFolderAcl) 'Set the permission with the modified inheritance flag 
                         ' The descriptor is read again after the write so that ordering is
                         ' checked on what was actually stored, not on the in-memory copy.
-                        ko = Directory.GetAccessControl(lstr_keys, AccessControlSections.Access)
-                        If Not ko.AreAccessRulesCanonical = True Then
-                            CanonicalizeDacl(ko)
-                            Directory.SetAccessControl(lstr_keys, ko)
+                        storedFolderAcl = Directory.GetAccessControl(lstr_keys, AccessControlSections.Access)
+                        If Not storedFolderAcl.AreAccessRulesCanonical = True Then
+                            CanonicalizeDacl(storedFolderAcl)
+                            Directory.SetAccessControl(lstr_keys, storedFolderAcl)
                         End If
                     Else
                         IsErrorFreeStatus = False
@@ -391,7 +391,7 @@ ErrorHandler:
     Private Sub RemoveAdvancedEmptyRightsAccountfromDir(ByVal strPath As String)
         Try
             'Collecting the Directory path to modify the properties
-            fpE = New DirectoryInfo(strPath)
+            targetFolderInfo = New DirectoryInfo(strPath)
             'Reading the current permission level
             currentFolderAcl = Directory.GetAccessControl(strPath, AccessControlSections.Access)
 
@@ -414,7 +414,7 @@ ErrorHandler:
                 currentFolderAcl.RemoveAccessRule(newAccessRule)
                 ' The descriptor is written after every removal. If a later removal fails, the
                 ' earlier ones stay applied.
-                fpE.SetAccessControl(currentFolderAcl)
+                targetFolderInfo.SetAccessControl(currentFolderAcl)
             Next MultiIndex
             ' Local paths have no host share to consult, so only network paths reach the share
             ' inheritance step.
@@ -436,7 +436,7 @@ ErrorHandler:
     Private Sub RemoveAdvancedEmptyRightsAccountfromFile(ByVal strPath As String)
         Try
             'Collecting the file path to modify the properties
-            kp = New FileInfo(strPath)
+            targetFileInfo = New FileInfo(strPath)
             'Reading the current permission level
             currentFileAcl = File.GetAccessControl(strPath, AccessControlSections.Access)
             'Check whether this path already in the inheritance preseved to preserve the while setting permission
@@ -457,7 +457,7 @@ ErrorHandler:
                 currentFileAcl.RemoveAccessRule(newAccessRule)
                 ' The descriptor is written after every removal. If a later removal fails, the
                 ' earlier ones stay applied.
-                kp.SetAccessControl(currentFileAcl)
+                targetFileInfo.SetAccessControl(currentFileAcl)
             Next MultiIndex
             If IslocalDrive Then 'Checking the selected path is LOCAL or NETWORK, if it is a local then skip the share based security settings
             Else
@@ -523,7 +523,7 @@ ErrorHandler:
     Private Sub AddSelectedModifierAccountsforDir()
         Dim Accessrule As FileSystemAccessRule
         Try
-            fpE = New DirectoryInfo(SharedFolder) ' Colleting the selected path to assign the permission
+            targetFolderInfo = New DirectoryInfo(SharedFolder) ' Colleting the selected path to assign the permission
             currentFolderAcl = Directory.GetAccessControl(SharedFolder, AccessControlSections.Access) ' Reading the current permission level
             If currentFolderAcl.AreAccessRulesProtected = True Then 'Checking whether this path already in the inheritance preseved to preserve the while setting permission
                 blnInheritanceEnabled = False
@@ -558,7 +558,7 @@ ErrorHandler:
                     WriteToLog(Err.Number, CStr("Unable to add the account " & """" & ku & """" & " to the directory " & """" & SharedFolder & """" & " permission list."), "DataCom-Permission Manager", "AddSelectedModifierAccountsforDir")
                 End If
             Next
-            setDirectoryController(currentFolderAcl, fpE) 'Calling setDirectoryController() to set the permission
+            setDirectoryController(currentFolderAcl, targetFolderInfo) 'Calling setDirectoryController() to set the permission
             If IslocalDrive Then 'Checking the selected path is LOCAL or NETWORK, if it is a local then skip the share based security settings
             Else
                 'Checking whether their is any permission change for the share permission while modifying the permission of the folder
