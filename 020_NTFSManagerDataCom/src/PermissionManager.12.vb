@@ -11,11 +11,11 @@ Partial Public Class PermissionManager
     Private storedFolderAcl As DirectorySecurity
     Private targetFolderInfo As DirectoryInfo
     Private targetFileInfo As FileInfo
-    Private ku As String                          'to store the modifier name value
+    Private modifierAccountName As String                          'to store the modifier name value
     ''' <summary>
     ''' The collection is rebuilt on every GetSharesFromHost call.
     ''' </summary>
-    Private lq As ShareCollection                 'contains the value for shares from that host
+    Private hostShares As ShareCollection                 'contains the value for shares from that host
 
     'Private sub to delete the report data in the database
     Private Sub ZapDataTable()
@@ -214,8 +214,8 @@ Partial Public Class PermissionManager
     Public Sub GetSharesFromHost(ByVal strpath As String)
         ' The collection is shared state. It is emptied first so shares from a previously
         ' queried host are never matched against this path.
-        lq.Clear()
-        lq.ShareCount = 0
+        hostShares.Clear()
+        hostShares.ShareCount = 0
         Dim totalAvailable As Integer
         Dim resumeHandle As Integer
         Dim shareInfoType As Integer
@@ -231,7 +231,7 @@ Partial Public Class PermissionManager
         Try
             hostname = GetServerNameFromUNCPath(strpath)
             ' A preferred length of -1 asks for all entries in one buffer. A nonzero result or
-            ' zero shares leaves lq empty, which the caller later reports as not found.
+            ' zero shares leaves hostShares empty, which the caller later reports as not found.
             resultCode = NetShareEnum(hostname, shareInfoType, bufPtr, -1, totalAvailable, readCount, resumeHandle)
             If ((0 = resultCode) AndAlso (totalAvailable > 0)) Then
                 Dim shareInfoDataType As Type = CType(IIf(2 = shareInfoType, GetType(SHARE_INFO_2), GetType(SHARE_INFO_1)), Type)
@@ -245,10 +245,10 @@ Partial Public Class PermissionManager
                     Dim shiPtr = New IntPtr(id)
                     If (1 = shareInfoType) Then
                         Dim shi1 = CType(Marshal.PtrToStructure(shiPtr, shareInfoDataType), SHARE_INFO_1)
-                        lq.Add(shi1.netname, "Access Denied", shi1.ShareType, shi1.Remark)
+                        hostShares.Add(shi1.netname, "Access Denied", shi1.ShareType, shi1.Remark)
                     Else
                         Dim shi2 = CType(Marshal.PtrToStructure(shiPtr, shareInfoDataType), SHARE_INFO_2)
-                        lq.Add(shi2.shi2_netname, shi2.shi2_path, shi2.shi2_type, shi2.shi2_remark)
+                        hostShares.Add(shi2.shi2_netname, shi2.shi2_path, shi2.shi2_type, shi2.shi2_remark)
                     End If
 
                     current = (current + 1)
@@ -263,7 +263,7 @@ Partial Public Class PermissionManager
         End Try
         ' This runs whether or not enumeration succeeded. An empty collection ends in the
         ' not-found report there.
-        CheckandapplyShareinheritance(strpath, lq)
+        CheckandapplyShareinheritance(strpath, hostShares)
     End Sub
 
     'This function is used to check the current directory inheritance and apply it
@@ -531,18 +531,18 @@ ErrorHandler:
                 blnInheritanceEnabled = True
             End If
             For Each store In SelectedAccounts
-                ku = store.Trim
-                SetStausTextnew(SharedFolder, ku, "Adding permissions for the selected accounts...", String.Empty)
-                currentAccountSid = GetSidValue(ku, SharedFolder)
+                modifierAccountName = store.Trim
+                SetStausTextnew(SharedFolder, modifierAccountName, "Adding permissions for the selected accounts...", String.Empty)
+                currentAccountSid = GetSidValue(modifierAccountName, SharedFolder)
                 ' An account whose SID cannot be resolved is reported and skipped, while the
                 ' remaining accounts are still added.
                 If currentAccountSid <> String.Empty Then ' Checking whether the sid value is aquired for the account
-                    If CheckUserandShareDomainName(SharedFolder, ku) = False Then ' Checking whether the domains around the share path and the user account is equivalent
-                        If CheckTrustedDomain(SharedFolder, ku) = False Then 'Checking whether a trust relationship exists between the domains
+                    If CheckUserandShareDomainName(SharedFolder, modifierAccountName) = False Then ' Checking whether the domains around the share path and the user account is equivalent
+                        If CheckTrustedDomain(SharedFolder, modifierAccountName) = False Then 'Checking whether a trust relationship exists between the domains
                             ' A domain mismatch without trust is only a warning.
                             ' IsErrorFreeStatus is left unchanged and the rule is still added.
-                            ErrorDescription.Add("The domains for the share path """ & SharedFolder & """ and the user name """ & ku & """ are different. The account will be displayed as SID only if the appropriate trust relationship does not exist between the domains. ") 'Consolidating the error massage
-                            WriteToLog(Err.Number, "The domains for the share path """ & SharedFolder & """ and the user name """ & ku & """ are different. The account will be displayed as SID only if the appropriate trust relationship does not exist between the domains. ", "DataCom-Permission Manager", "AddSelectedModifierAccountsforDir")
+                            ErrorDescription.Add("The domains for the share path """ & SharedFolder & """ and the user name """ & modifierAccountName & """ are different. The account will be displayed as SID only if the appropriate trust relationship does not exist between the domains. ") 'Consolidating the error massage
+                            WriteToLog(Err.Number, "The domains for the share path """ & SharedFolder & """ and the user name """ & modifierAccountName & """ are different. The account will be displayed as SID only if the appropriate trust relationship does not exist between the domains. ", "DataCom-Permission Manager", "AddSelectedModifierAccountsforDir")
                         End If
                     End If
                     'Creating the access rule allowing the read and execute permission for the account
@@ -552,10 +552,10 @@ ErrorHandler:
                     currentFolderAcl.AddAccessRule(Accessrule)
                 Else
                     IsErrorFreeStatus = False
-                    If Not ErrorDescription.Contains(CStr("Unable to add the account " & """" & ku & """" & " to the directory " & """" & SharedFolder & """" & " permission list.")) Then
-                        ErrorDescription.Add(CStr("Unable to add the account " & """" & ku & """" & " to the directory " & """" & SharedFolder & """" & " permission list."))
+                    If Not ErrorDescription.Contains(CStr("Unable to add the account " & """" & modifierAccountName & """" & " to the directory " & """" & SharedFolder & """" & " permission list.")) Then
+                        ErrorDescription.Add(CStr("Unable to add the account " & """" & modifierAccountName & """" & " to the directory " & """" & SharedFolder & """" & " permission list."))
                     End If
-                    WriteToLog(Err.Number, CStr("Unable to add the account " & """" & ku & """" & " to the directory " & """" & SharedFolder & """" & " permission list."), "DataCom-Permission Manager", "AddSelectedModifierAccountsforDir")
+                    WriteToLog(Err.Number, CStr("Unable to add the account " & """" & modifierAccountName & """" & " to the directory " & """" & SharedFolder & """" & " permission list."), "DataCom-Permission Manager", "AddSelectedModifierAccountsforDir")
                 End If
             Next
             setDirectoryController(currentFolderAcl, targetFolderInfo) 'Calling setDirectoryController() to set the permission
