@@ -21,7 +21,7 @@ Imports System.ServiceProcess
 
 Partial Public Class PermissionManager
 
-    Private ju As String
+    Private applyToText As String
 
     Public Sub SearchselectedReplaceAccountpathPermissions(ByVal ApplySubDir As Boolean, ByVal ApplysubFiles As Boolean, ByVal ReplaceLeafNodes As Boolean)
         Try
@@ -469,11 +469,11 @@ Partial Public Class PermissionManager
                         ' entry on the folder gives two calls.
                         If replaceRule.IsInherited = False And String.Equals(currentAccountSid, replaceRule.IdentityReference.ToString(), StringComparison.InvariantCultureIgnoreCase) Then
                             strRights = SeperateBasicandAdvancedPermission(replaceRule.FileSystemRights)
-                            ju = GetApplyTo(replaceRule.InheritanceFlags, replaceRule.PropagationFlags, strPath)
+                            applyToText = GetApplyTo(replaceRule.InheritanceFlags, replaceRule.PropagationFlags, strPath)
                             strAccessType = replaceRule.AccessControlType.ToString()
                             blnFound = True
 
-                            StoreCollectedPermissionsforReplace(strPath, strReplaceAccount, strRights, strAccessType, ju, "No")
+                            StoreCollectedPermissionsforReplace(strPath, strReplaceAccount, strRights, strAccessType, applyToText, "No")
                         End If
                     Next
                 Else
@@ -493,11 +493,11 @@ Partial Public Class PermissionManager
                     For Each accountRule As System.Security.AccessControl.FileSystemAccessRule In accessRules
                         If accountRule.IsInherited = False And String.Equals(currentAccountSid, accountRule.IdentityReference.ToString(), StringComparison.InvariantCultureIgnoreCase) Then
                             strRights = SeperateBasicandAdvancedPermission(accountRule.FileSystemRights)
-                            ju = GetApplyTo(accountRule.InheritanceFlags, accountRule.PropagationFlags, strPath)
+                            applyToText = GetApplyTo(accountRule.InheritanceFlags, accountRule.PropagationFlags, strPath)
                             strAccessType = accountRule.AccessControlType.ToString()
                             blnFound = True
 
-                            StoreCollectedPermissionsforReplace(strPath, strAccount, strRights, strAccessType, ju, "No")
+                            StoreCollectedPermissionsforReplace(strPath, strAccount, strRights, strAccessType, applyToText, "No")
                         End If
                     Next
                 Else
