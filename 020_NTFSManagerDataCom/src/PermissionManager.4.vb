@@ -6,14 +6,14 @@ Imports NTFSSecurityManagementSuiteCommon
 Partial Public Class PermissionManager
 
     ''' <summary>
-    ''' Set when any rule is removed or any error occurs, and only then is op called at the end of a
+    ''' Set when any rule is removed or any error occurs, and only then is CheckandAllowInheritance called at the end of a
     ''' remove method. Shared by all remove methods; each one resets it to False before its own
     ''' pass.
     ''' </summary>
     Private blnRecheckInheritance As Boolean
     ''' <summary>
     ''' False when the access rules were already protected, True otherwise. It is captured before
-    ''' any change and passed to op.
+    ''' any change and passed to CheckandAllowInheritance.
     ''' </summary>
     Private blnInheritanceEnabled As Boolean
     Private currentFolderAcl As DirectorySecurity
@@ -47,7 +47,7 @@ Partial Public Class PermissionManager
             End If
             For Each account As String In SelectedAccounts
                 ' An empty result means the account could not be resolved. It is reported and
-                ' skipped, and blnRecheckInheritance is still set so op runs.
+                ' skipped, and blnRecheckInheritance is still set so CheckandAllowInheritance runs.
                 currentAccountSid = GetSidValue(account, path)
                 If Not currentAccountSid = String.Empty Then
                     ' Explicit rules only, with identities given as SIDs, so they can be compared
@@ -106,7 +106,7 @@ Partial Public Class PermissionManager
             ' Removing rights from an Allow rule can leave an explicit rule whose only right is
             ' Synchronize. Rules left holding exactly Synchronize are dropped in this second pass.
             If SelectedAceTypelist.Contains("Both") = True Or SelectedAceTypelist.Contains("Allow") = True Then
-                ' Read again so this pass sees the descriptor as it is after TcXM2Z.
+                ' Read again so this pass sees the descriptor as it is after setDirectoryController.
                 currentFolderAcl = System.IO.Directory.GetAccessControl(path, AccessControlSections.Access)
                 For Each existingRule In currentFolderAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                     If existingRule.IsInherited = False And existingRule.FileSystemRights = FileSystemRights.Synchronize Then
@@ -159,7 +159,7 @@ Partial Public Class PermissionManager
     End Sub
 
     ''' <summary>
-    ''' Post-order walk: every child subtree is finished before qf runs on this folder. An exception
+    ''' Post-order walk: every child subtree is finished before ProcessDirectoryforRevokePermissions runs on this folder. An exception
     ''' stops this folder's subtree only.
     ''' </summary>
     Private Sub TraverseRemoveDirectorySelectedAccounts(ByVal path As String)
@@ -277,7 +277,7 @@ Partial Public Class PermissionManager
 
     ''' <summary>
     ''' For each shared path, folders go through the chosen level mode, then the root itself, then,
-    ''' if requested, every file in the tree. A single file goes straight to nf.
+    ''' if requested, every file in the tree. A single file goes straight to RemoveallFileAccountwithoutpermissionSelection.
     ''' </summary>
     Public Sub RemoveallAccountswithoutPermissionSelection(ByVal ApplySubDirs As Boolean, ByVal ApplySubFiles As Boolean, ByVal ApplyLeafNodes As Boolean)
         Dim path As String
@@ -303,7 +303,7 @@ Partial Public Class PermissionManager
                     ElseIf ApplySubDirs = True Then
                         RemoveallDirAccountwithoutpermissionSelectionwithApplySubDirs(path)
                     End If
-                    ' qg runs only in plain subfolder mode. The level modes receive ApplySubFiles
+                    ' TraverseFolderFilestoRevokeAccount runs only in plain subfolder mode. The level modes receive ApplySubFiles
                     ' themselves.
                     If ApplySubFiles = True And ApplyafterNlevel = False And ApplyUptoNlevel = False And ApplyonNlevel = False And ApplyLeafNodes = False Then
                         TraverseFolderFilestoRevokeAccount("RemoveallDirAccountwithoutpermissionSelection", path)
@@ -412,7 +412,7 @@ Partial Public Class PermissionManager
 
     ''' <summary>
     ''' Same walk as RemoveallFileAccountwithoutpermissionSelectionwithApplySubFiles, applying
-    ''' U51UeZ to each file.
+    ''' RemoveselectedfileAccountwithoutpermissionSelection to each file.
     ''' </summary>
     Private Sub RemoveselectedFileAccountwithoutpermissionSelectionwithApplySubFiles(ByVal path As String)
         Dim fpaths As String()

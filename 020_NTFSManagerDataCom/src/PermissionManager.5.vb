@@ -40,7 +40,7 @@ Partial Public Class PermissionManager
     ''' <summary>
     ''' Recursive step of the folder walk: children first, then this folder. An error is recorded
     ''' and the walk moves on to the next sibling. If listing this folder's subfolders fails, the
-    ''' folder's own entries are left unchanged, because qf sits inside the same Try.
+    ''' folder's own entries are left unchanged, because ProcessDirectoryforRevokePermissions sits inside the same Try.
     ''' </summary>
     Private Sub TraverseRemoveselectedDirAccountwithoutpermissionSelection(ByVal subDirName As String)
         Dim rootDir As DirectoryInfo = Nothing
@@ -106,7 +106,7 @@ Partial Public Class PermissionManager
                             IsErrorFreeStatus = False
                             If ErrorDescription.Contains(Err.Description) = False Then ErrorDescription.Add(Err.Description)
                             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveselectedfileAccountwithoutpermissionSelection")
-                            ' A failed entry still marks the file as changed, so op is still
+                            ' A failed entry still marks the file as changed, so CheckandAllowInheritance is still
                             ' called below.
                             blnRecheckInheritance = True
                         End Try

@@ -277,7 +277,7 @@ Partial Public Class PermissionManager
                 End If
             Next
 
-            ' GetCacls runs once, after every account has been tried, and only when at least one
+            ' CheckandAllowInheritance runs once, after every account has been tried, and only when at least one
             ' ACL write failed in the inner catch. An account whose SID lookup returned empty does
             ' not set blnRecheckInheritance.
             If blnRecheckInheritance Then
@@ -289,7 +289,7 @@ Partial Public Class PermissionManager
             If Not ErrorDescription.Contains(Err.Description) Then ErrorDescription.Add(Err.Description)
 
             mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "ReplaceAccountswithSelectedPermissionsfromDirectory")
-            ' blnRecheckInheritance is set here too, but Exit Sub skips the GetCacls step, so the value only remains
+            ' blnRecheckInheritance is set here too, but Exit Sub skips the CheckandAllowInheritance step, so the value only remains
             ' in the field.
             blnRecheckInheritance = True
             Exit Sub

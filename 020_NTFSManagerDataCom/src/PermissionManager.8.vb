@@ -465,7 +465,7 @@ Partial Public Class PermissionManager
                 If currentAccountSid <> String.Empty Then
                     For Each replaceRule As System.Security.AccessControl.FileSystemAccessRule In accessRules
                         ' The SID comparison ignores case. Every matching explicit rule gets
-                        ' its own Ut3ad call, so an account with both an Allow and a Deny
+                        ' its own StoreCollectedPermissionsforReplace call, so an account with both an Allow and a Deny
                         ' entry on the folder gives two calls.
                         If replaceRule.IsInherited = False And String.Equals(currentAccountSid, replaceRule.IdentityReference.ToString(), StringComparison.InvariantCultureIgnoreCase) Then
                             strRights = SeperateBasicandAdvancedPermission(replaceRule.FileSystemRights)
