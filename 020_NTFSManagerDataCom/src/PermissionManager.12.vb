@@ -408,7 +408,7 @@ ErrorHandler:
             currentAccountSid = SelectedAccountSid.ToString
             'In Multi-user
             For Each MultiIndex As Integer In lstSelectedIndex
-                Dim newAccessRule As FileSystemAccessRule = New FileSystemAccessRule(New SecurityIdentifier(currentAccountSid), CType(2032127, FileSystemRights), CType(Inheritenceflag, InheritanceFlags), CType(Propagationflag, PropagationFlags), CType(NTFSSecurityManagementSuiteCommon.mGlob.shareEnum.Shares(MultiIndex).AccessType, AccessControlType))
+                Dim newAccessRule As FileSystemAccessRule = New FileSystemAccessRule(New SecurityIdentifier(currentAccountSid), FileSystemRights.FullControl, CType(Inheritenceflag, InheritanceFlags), CType(Propagationflag, PropagationFlags), CType(NTFSSecurityManagementSuiteCommon.mGlob.shareEnum.Shares(MultiIndex).AccessType, AccessControlType))
                 ' The same SID is removed once for each selected index, each time with that
                 ' index's access type.
                 currentFolderAcl.RemoveAccessRule(newAccessRule)
@@ -451,7 +451,7 @@ ErrorHandler:
             currentAccountSid = SelectedAccountSid.ToString
             'In Multi-user
             For Each MultiIndex As Integer In lstSelectedIndex
-                Dim newAccessRule As FileSystemAccessRule = New FileSystemAccessRule(New SecurityIdentifier(currentAccountSid), CType(2032127, FileSystemRights), CType(Inheritenceflag, InheritanceFlags), CType(Propagationflag, PropagationFlags), CType(NTFSSecurityManagementSuiteCommon.mGlob.shareEnum.Shares(MultiIndex).AccessType, AccessControlType))
+                Dim newAccessRule As FileSystemAccessRule = New FileSystemAccessRule(New SecurityIdentifier(currentAccountSid), FileSystemRights.FullControl, CType(Inheritenceflag, InheritanceFlags), CType(Propagationflag, PropagationFlags), CType(NTFSSecurityManagementSuiteCommon.mGlob.shareEnum.Shares(MultiIndex).AccessType, AccessControlType))
                 ' The same SID is removed once for each selected index, each time with that
                 ' index's access type.
                 currentFileAcl.RemoveAccessRule(newAccessRule)
