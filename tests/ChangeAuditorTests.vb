@@ -28,7 +28,7 @@ Public Class ChangeAuditorTests
     <Fact>
     Public Sub ServiceRestartSentByTheAnalyserIsTheOneTheHelperRuns()
         ' The message Audit.PerformAction(Restart, True) hands to NTFSTokenEvaluator.exe.
-        Dim tInterpreter As Type = GetType(Audit).Assembly.GetType("NTFSChangeAuditorAnalyser.a.WindowServiceMessageInterpreter")
+        Dim tInterpreter As Type = GetType(Audit).Assembly.GetType("NTFSChangeAuditorAnalyser.WindowServiceMessageInterpreter")
         Dim objInterpreter As ObjectToMessageInterpreter = CType(Activator.CreateInstance(tInterpreter, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing,
             New Object() {ConsoleMessageInterpreterSupportedAreas.Service, Chr(34) & "NTFS Listener Service" & Chr(34), ConsoleMessageInterpreterSupportedMethods.PerformAction, New Object() {WindowServiceAction.Restart, True}}, Nothing), ObjectToMessageInterpreter)
         Dim strArguments As String = objInterpreter.Interpret()

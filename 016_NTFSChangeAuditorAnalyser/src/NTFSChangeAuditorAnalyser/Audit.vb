@@ -462,9 +462,9 @@ Public Class Audit
     Private Shared Function StartConsoleAppForElevatedRights(ByVal Area As ConsoleMessageInterpreterSupportedAreas, ByVal Argument As String, ByVal Method As ConsoleMessageInterpreterSupportedMethods, ByVal ParamArray Parameters() As Object) As Boolean
         Dim objProcess As Process = Nothing
         Try
-            Dim objInterpreter As a.WindowServiceMessageInterpreter
+            Dim objInterpreter As WindowServiceMessageInterpreter
             Dim strArguments As String
-            objInterpreter = New a.WindowServiceMessageInterpreter(Area, Argument, Method, Parameters)
+            objInterpreter = New WindowServiceMessageInterpreter(Area, Argument, Method, Parameters)
             strArguments = objInterpreter.Interpret()
             objProcess = New Process()
             With objProcess

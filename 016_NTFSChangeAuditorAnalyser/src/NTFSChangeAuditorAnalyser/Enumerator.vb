@@ -1,4 +1,3 @@
-Imports NTFSChangeAuditorAnalyser.a
 Imports NTFSSecurityManagementSuiteCommon
 Namespace NTFSChangeAuditorAnalyser
 <System.Runtime.InteropServices.ProgId("Enumerator_NET.Enumerator")> _

@@ -1,6 +1,6 @@
 Imports NTFSSecurityManagementSuiteCommon
 
-Namespace NTFSChangeAuditorAnalyser.a
+Namespace NTFSChangeAuditorAnalyser
 ''' <summary>
 ''' Builds the pipe-separated message that the console parser reads back:
 ''' area|name|method|parameters.

@@ -1,6 +1,6 @@
 Option Strict Off
 Option Explicit On
-Namespace NTFSChangeAuditorAnalyser.a
+Namespace NTFSChangeAuditorAnalyser
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmErrormsg
 #Region "Windows Form Designer generated code "

@@ -1,5 +1,5 @@
 Imports NTFSSecurityManagementSuiteCommon
-Namespace NTFSChangeAuditorAnalyser.a
+Namespace NTFSChangeAuditorAnalyser
 ''' <summary>
 ''' Shows the rows of table mstr_ErrorTableName from database mstr_DbName. Both must be set before
 ''' the form is shown, because every activation reads them.

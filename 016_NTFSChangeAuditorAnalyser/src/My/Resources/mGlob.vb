@@ -130,7 +130,7 @@ Namespace NTFSChangeAuditorAnalyser
             Dim Rs1 As Object = Nothing
             Dim msql As String = String.Empty
             temp = 0
-            Dim frmme As a.frmErrormsg
+            Dim frmme As frmErrormsg
             Dim strErrDescription As String = String.Empty
             ' This is the result when the connection never opens.
             GetReportStatusWithTableName = String.Empty
@@ -145,7 +145,7 @@ Namespace NTFSChangeAuditorAnalyser
                     End If
                     If NTFSSecurityManagementSuiteCommon.mGlob.HasData(tmpSql, Astr_DbName) = True Then
                         If ABShowMessage Then
-                            frmme = New a.frmErrormsg
+                            frmme = New frmErrormsg
 
                             With frmme
                                 .mstr_DbName = Astr_DbName
