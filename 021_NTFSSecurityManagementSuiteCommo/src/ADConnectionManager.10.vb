@@ -161,7 +161,7 @@ Partial Public Class ADConnectionManager
                         ' back to the table.
                         If blnIsLocal Then
                             'we know that the domain is selected as Local. using invisibility mode, so make the connection once again here.
-                            MakeBindingInvisibleMode(strDomain, strDefaultClientLocation, ai, True, processupdater.UpdaterUI)
+                            MakeBindingInvisibleMode(strDomain, strDefaultClientLocation, StrSessionPassword, True, processupdater.UpdaterUI)
                         ElseIf blnIsSavedApplet Then
                             'this means that the option is for using outside profile so get the list existing profiles and check with it.
                             Password = String.Empty
@@ -254,7 +254,7 @@ Partial Public Class ADConnectionManager
 
                         If blnIsLocal Then
                             'we know that the domain is selected as Local. using invisibility mode, so make the connection once again here.
-                            MakeForestBindingInvisibleMode(strDomain, strDefaultClientLocation, ai, True, processupdater.UpdaterUI)
+                            MakeForestBindingInvisibleMode(strDomain, strDefaultClientLocation, StrSessionPassword, True, processupdater.UpdaterUI)
                         ElseIf blnIsSavedApplet Then
                             'this means that the option is for using outside profile so get the list existing profiles and check with it.
                             Password = String.Empty

@@ -12,8 +12,8 @@ Imports System.DirectoryServices.ActiveDirectory
 Partial Public Class ADConnectionManager
 
 #Region "Variable"
-    Private Shared ah As String
-    Private Shared ai As String
+    Private Shared StrSessionUserName As String
+    Private Shared StrSessionPassword As String
 #End Region
 
 #Region "Shared Functions"
@@ -389,7 +389,7 @@ Partial Public Class ADConnectionManager
                 ' A host that does not answer the ping makes the function return False without
                 ' showing any message.
                 If My.Computer.Network.Ping(strServerName) = True Then
-                    If Utilities.GetNetBiosDomainName(strServerName, ah, ai, strNetBIOSDomainName, True, vResults, strFileServer) = True Then
+                    If Utilities.GetNetBiosDomainName(strServerName, StrSessionUserName, StrSessionPassword, strNetBIOSDomainName, True, vResults, strFileServer) = True Then
                         If ISEmpty(strNetBIOSDomainName) = True Then
                             Call MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, GStr_MsgCap)
                             Return blnIsValid
