@@ -11,7 +11,7 @@ Partial Public Class ADConnectionManager
     ''' Keeps the most recent computer list built by EnumerateADComputersForDomain. The next call
     ''' overwrites it.
     ''' </summary>
-    Private Shared ao As Dictionary(Of String, String)
+    Private Shared DctLastADComputerItems As Dictionary(Of String, String)
 
     Public Shared Sub UpdateConnectionTable(strDomainName As String, ConnectionState As String)
         Try
@@ -520,7 +520,7 @@ Partial Public Class ADConnectionManager
                                 processupdater.OnProcessStatusUpdate("Enumerating servers for:" & Space(1) & strDomainName)
 
                                 ' A repeated host name makes Add throw, so control jumps to the
-                                ' Catch and the assignments to ao and dctServerItems are skipped.
+                                ' Catch and the assignments to DctLastADComputerItems and dctServerItems are skipped.
                                 ' The value stored here is the domain name, not the Server Type
                                 ' that the enumeration functions supply.
                                 dcComputerItems.Add(CStr(objRs("Host Name").value), strDomainName)
@@ -555,8 +555,8 @@ Partial Public Class ADConnectionManager
             End If
 
             ' Assign to class variable
-            ao = dcComputerItems
-            ' The caller receives the same dictionary instance held in ao, so changes made through
+            DctLastADComputerItems = dcComputerItems
+            ' The caller receives the same dictionary instance held in DctLastADComputerItems, so changes made through
             ' either reference are seen by both.
             dctServerItems = dcComputerItems
 
