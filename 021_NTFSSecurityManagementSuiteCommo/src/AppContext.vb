@@ -5,7 +5,7 @@ Public Class DirectoryServiceUtilities
     ''' <summary>
     ''' Source label passed to WriteToLog by every method of this class.
     ''' </summary>
-    Const fw As String = "RendaVo.DirectoryServiceUtilities"
+    Const MODULE_NAME As String = "RendaVo.DirectoryServiceUtilities"
     Public Const UNKNOWN_ACCOUNT As String = "Unknown Account"
 
     ''' <summary>
@@ -80,7 +80,7 @@ Public Class DirectoryServiceUtilities
 
 
         Catch ex As Exception
-            WriteToLog(Err.Number, ex.Message, fw, "GetPropertyResultsForDirectoryEntry")
+            WriteToLog(Err.Number, ex.Message, MODULE_NAME, "GetPropertyResultsForDirectoryEntry")
         End Try
     End Function
 
@@ -120,7 +120,7 @@ Public Class DirectoryServiceUtilities
                         ' rethrown, so one controller without the property stops the whole
                         ' scan.
                         Dim Message As String = DatePropertyName & "- Access denied for the account " & Quotes(IIf(String.IsNullOrEmpty(UserName), My.User.Name, UserName)) & " on " & DistinguishedName & " or directory property cannot be found in the cache"
-                        WriteToLog(0, Message, fw, "GetLatestDateFromDCsForLargeIntegerType")
+                        WriteToLog(0, Message, MODULE_NAME, "GetLatestDateFromDCsForLargeIntegerType")
                         Throw New System.UnauthorizedAccessException(Message)
                     End If
 
@@ -141,11 +141,11 @@ Public Class DirectoryServiceUtilities
             Throw
         Catch ex As DirectoryServices.DirectoryServicesCOMException
             DateValue = Nothing
-            WriteToLog(Err.Number, ex.Message, fw, "DirectoryServicesCOMException-GetLatestDateFromDCsForLargeIntegerType")
+            WriteToLog(Err.Number, ex.Message, MODULE_NAME, "DirectoryServicesCOMException-GetLatestDateFromDCsForLargeIntegerType")
             Return False
         Catch ex As Exception
             DateValue = Nothing
-            WriteToLog(Err.Number, ex.Message, fw, "GetLatestDateFromDCsForLargeIntegerType")
+            WriteToLog(Err.Number, ex.Message, MODULE_NAME, "GetLatestDateFromDCsForLargeIntegerType")
             Return False
         End Try
     End Function
@@ -195,7 +195,7 @@ Public Class DirectoryServiceUtilities
             End If
 
         Catch ex As Exception
-            WriteToLog(Err.Number, Err.Description, fw, "OpendirectoryEntryobject")
+            WriteToLog(Err.Number, Err.Description, MODULE_NAME, "OpendirectoryEntryobject")
             Return False
         End Try
 

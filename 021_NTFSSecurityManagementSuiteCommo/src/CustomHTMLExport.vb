@@ -32,7 +32,7 @@ Public Class CustomHTMLExport
             ' for that key is kept.
             Me.ReportHeaders.Add(HeaderName, HeaderValue)
         Catch ex As Exception
-            Call WriteToLog(Err.Number, Err.Description, fm, "AddReportHeader")
+            Call WriteToLog(Err.Number, Err.Description, callerPath, "AddReportHeader")
         End Try
     End Function
     Public Function AppendRecordSet(ByRef objRecordset As ADOR.Recordset, ByVal IsHighlightNeeded As Boolean, ByVal ItemstoHiglight As List(Of String), ByVal PermissionstoHighlight As List(Of String), ByVal AccounttoHighlight As List(Of String)) As Boolean
@@ -145,7 +145,7 @@ Public Class CustomHTMLExport
             HTMLWriter.Flush()
             HTMLWriter.Close()
         Catch ex As Exception
-            Call WriteToLog(Err.Number, Err.Description, fm, "AppendRecordSet")
+            Call WriteToLog(Err.Number, Err.Description, callerPath, "AppendRecordSet")
         End Try
     End Function
     ''' <summary>
@@ -174,7 +174,7 @@ Public Class CustomHTMLExport
             HTMLWriter.Flush()
             HTMLWriter.Close()
         Catch ex As Exception
-            Call WriteToLog(Err.Number, Err.Description, fm, "EndReportProcessing")
+            Call WriteToLog(Err.Number, Err.Description, callerPath, "EndReportProcessing")
 
         End Try
     End Function
@@ -252,7 +252,7 @@ Public Class CustomHTMLExport
             End With
             HTMLWriter.Close()
         Catch ex As Exception
-            Call WriteToLog(Err.Number, Err.Description, fm, "StartReportProcessing")
+            Call WriteToLog(Err.Number, Err.Description, callerPath, "StartReportProcessing")
         End Try
     End Function
     Public Function AppendDataFromGridView(ByRef objRecords As DataGridView) As Boolean
@@ -319,7 +319,7 @@ Public Class CustomHTMLExport
             HTMLWriter.Close()
 
         Catch ex As Exception
-            Call WriteToLog(Err.Number, Err.Description, fm, "AppendDataFromGridView")
+            Call WriteToLog(Err.Number, Err.Description, callerPath, "AppendDataFromGridView")
         End Try
     End Function
     ''' <summary>
@@ -390,11 +390,11 @@ Public Class CustomHTMLExport
             HTMLWriter.Close()
 
         Catch ex As Exception
-            Call WriteToLog(Err.Number, Err.Description, fm, "AppendDataFromGridView")
+            Call WriteToLog(Err.Number, Err.Description, callerPath, "AppendDataFromGridView")
         End Try
     End Function
     ''' <summary>
     ''' Module name that every WriteToLog call in this class passes along.
     ''' </summary>
-    Dim fm As String = "ExportToHTML"
+    Dim callerPath As String = "ExportToHTML"
 End Class

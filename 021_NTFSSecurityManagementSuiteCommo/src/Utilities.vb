@@ -12,7 +12,7 @@ Public Class Utilities
     ''' <summary>
     ''' Source name passed to WriteToLog for every log entry written by this class.
     ''' </summary>
-    Private Const tl As String = "NTFSSecurityAuditorCommon.Utilities"
+    Private Const MODULE_NAME As String = "NTFSSecurityAuditorCommon.Utilities"
     ''' <summary>
     ''' Field order and types must match the level 100 workstation record, because
     ''' PtrToStructure copies this layout straight out of the buffer that NetWkstaGetInfo
@@ -196,11 +196,11 @@ Public Class Utilities
                 End If
             ElseIf netapistatus = NetApiStatus.DCNotFound Then
                 'Error occured
-                WriteToLog(Err.Number, Err.Description, tl, "GetDCName1")
+                WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetDCName1")
             End If
         Catch ex As Exception
             ' Any exception leaves the return value as the empty string.
-            WriteToLog(Err.Number, Err.Description, tl, "GetDCName2")
+            WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetDCName2")
         Finally
             ' Runs on every path, so the buffer from a successful call is released only after
             ' the copy at 144.
@@ -248,7 +248,7 @@ Public Class Utilities
                 Dim win32Ex As Win32Exception
                 win32Ex = New Win32Exception(Sts)
                 ErrorMessage = win32Ex.Message
-                WriteToLog(Err.Number, "Error occurred while binding to the computer: " & ServerName & "-" & win32Ex.Message, tl, "GetNetBiosName")
+                WriteToLog(Err.Number, "Error occurred while binding to the computer: " & ServerName & "-" & win32Ex.Message, MODULE_NAME, "GetNetBiosName")
                 win32Ex = Nothing
                 GetNetBiosName = False
             ElseIf Sts = NERR_Success Then
@@ -271,7 +271,7 @@ Public Class Utilities
         Catch ex As Exception
             ' Exceptions are logged and reported only as False. ErrorMessage is not set on
             ' this path.
-            WriteToLog(Err.Number, Err.Description, tl, "GetNetBiosName")
+            WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetNetBiosName")
             GetNetBiosName = False
         End Try
     End Function
@@ -363,7 +363,7 @@ Public Class Utilities
             If retVal <> 0 Then
                 Dim win32Ex As New Win32Exception(retVal)
                 ErrorMessage = win32Ex.Message
-                WriteToLog(Err.Number, "Error occurred while binding to the computer: " & strComputerName & "-" & win32Ex.Message, tl, "GetNetBiosName")
+                WriteToLog(Err.Number, "Error occurred while binding to the computer: " & strComputerName & "-" & win32Ex.Message, MODULE_NAME, "GetNetBiosName")
                 win32Ex = Nothing
                 Return True
             ElseIf retVal = NERR_Success Then
@@ -447,7 +447,7 @@ Public Class Utilities
                 varErrorInfo = New Object(1) {}
                 varErrorInfo(0) = Sts
                 varErrorInfo(1) = strErrorDesc
-                WriteToLog(Err.Number, "Error occurred while binding to the computer: " & ServerName & "-" & win32Ex.Message, tl, "GetNetBiosDomainName")
+                WriteToLog(Err.Number, "Error occurred while binding to the computer: " & ServerName & "-" & win32Ex.Message, MODULE_NAME, "GetNetBiosDomainName")
                 win32Ex = Nothing
                 blnReturn = False
             ElseIf Sts = NERR_Success Then
@@ -481,7 +481,7 @@ Public Class Utilities
             varErrorInfo = New Object(1) {}
             varErrorInfo(0) = Err.Number
             varErrorInfo(1) = Err.Description
-            WriteToLog(Err.Number, Err.Description, tl, "GetNetBiosDomainName")
+            WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetNetBiosDomainName")
             blnReturn = False
         End Try
         Return blnReturn
@@ -514,7 +514,7 @@ Public Class Utilities
             End If
 
         Catch ex As Exception
-            WriteToLog(Err.Number, Err.Description, tl, "PingIPAddress")
+            WriteToLog(Err.Number, Err.Description, MODULE_NAME, "PingIPAddress")
         End Try
         Return blnReturn
     End Function
@@ -541,7 +541,7 @@ Public Class Utilities
                 LookupIPAddress = False
             End If
         Catch ex As Exception
-            WriteToLog(Err.Number, Err.Description, tl, "LookupIPAddress")
+            WriteToLog(Err.Number, Err.Description, MODULE_NAME, "LookupIPAddress")
             VarerrInfo = New Object(1) {}
             VarerrInfo(0) = Err.Number
             VarerrInfo(1) = Err.Description
@@ -613,7 +613,7 @@ Public Class Utilities
             FindEnumSettings(Path.Combine(CurrentPath("Settings", True), "SQLServerDetails.xml"), ADConnectionManager.EnumerationMode)
             Return True
         Catch ex As Exception
-            WriteToLog(Err.Number, ex.Message, tl, "IsDataBaseSettingsAvailable")
+            WriteToLog(Err.Number, ex.Message, MODULE_NAME, "IsDataBaseSettingsAvailable")
         End Try
     End Function
 #End Region
@@ -654,7 +654,7 @@ Public Class Utilities
                 End If
             End If
         Catch ex As Exception
-            WriteToLog(Err.Number, Err.Description, tl, "FindDatabase")
+            WriteToLog(Err.Number, Err.Description, MODULE_NAME, "FindDatabase")
         End Try
         Return strAuthenticationMode
     End Function
@@ -686,7 +686,7 @@ Public Class Utilities
                 End If
             End If
         Catch ex As Exception
-            WriteToLog(Err.Number, Err.Description, tl, "FindEnumMode")
+            WriteToLog(Err.Number, Err.Description, MODULE_NAME, "FindEnumMode")
         End Try
         Return blnEunmModeFInd
     End Function
@@ -734,7 +734,7 @@ Public Class Utilities
                                     Password = NW.Password
                                     NW = Nothing
                                 Else
-                                    WriteToLog(Err.Number, "Stored profile for the username '" & UserName & "' not available.", tl, "OpenConnection")
+                                    WriteToLog(Err.Number, "Stored profile for the username '" & UserName & "' not available.", MODULE_NAME, "OpenConnection")
                                 End If
                             End If
                         Next
@@ -744,7 +744,7 @@ Public Class Utilities
 
             End If
         Catch ex As Exception
-            WriteToLog(Err.Number, ex.Message, tl, "GetSQLServerSettingsFromXML")
+            WriteToLog(Err.Number, ex.Message, MODULE_NAME, "GetSQLServerSettingsFromXML")
         Finally
             ' Set in Finally, so an exception anywhere above yields False.
             GetSQLServerSettingsFromXML = blnReturnvalue
@@ -791,7 +791,7 @@ Public Class Utilities
                 End If
             End If
         Catch ex As Exception
-            WriteToLog(Err.Number, Err.Description, tl, "CheckSQLExistence")
+            WriteToLog(Err.Number, Err.Description, MODULE_NAME, "CheckSQLExistence")
             CloseSQLConnection(objcn, False)
         Finally
             objcn = Nothing
@@ -897,7 +897,7 @@ Public Class Utilities
             End If
 
         Catch ex As Exception
-            WriteToLog(Err.Number, ex.Message, tl, "GetEmailAlertSettingsFromXML")
+            WriteToLog(Err.Number, ex.Message, MODULE_NAME, "GetEmailAlertSettingsFromXML")
         End Try
     End Function
 #End Region
@@ -921,15 +921,15 @@ Public Class Utilities
                     If Not String.IsNullOrEmpty(NW.Password) Then
                         Return NW.Password
                     Else
-                        WriteToLog(Err.Number, String.Format("User name - '{0}' returned empty password from vault", UserName), tl, "GetPassWordFromVault")
+                        WriteToLog(Err.Number, String.Format("User name - '{0}' returned empty password from vault", UserName), MODULE_NAME, "GetPassWordFromVault")
                         Return String.Empty
                     End If
                 Else
-                    WriteToLog(Err.Number, String.Format("User name - '{0}' does not exists", UserName), tl, "GetPassWordFromVault")
+                    WriteToLog(Err.Number, String.Format("User name - '{0}' does not exists", UserName), MODULE_NAME, "GetPassWordFromVault")
                 End If
             End If
         Catch ex As Exception
-            WriteToLog(Err.Number, ex.Message, tl, "GetPassWordFromVault")
+            WriteToLog(Err.Number, ex.Message, MODULE_NAME, "GetPassWordFromVault")
         End Try
         Return String.Empty
     End Function
@@ -946,7 +946,7 @@ Public Class Utilities
             objCmd = New SqlClient.SqlCommand(SQLQuery, objcn)
             Return objCmd.ExecuteScalar
         Catch ex As Exception
-            WriteToLog(Err.Number, ex.Message, tl, callingFunction & " - " & "GetSingleValueFromTable")
+            WriteToLog(Err.Number, ex.Message, MODULE_NAME, callingFunction & " - " & "GetSingleValueFromTable")
         Finally
             If Not objCmd Is Nothing Then
                 objCmd.Dispose()
@@ -976,7 +976,7 @@ Public Class Utilities
                 Return 0
             End If
         Catch ex As Exception
-            WriteToLog(Err.Number, ex.Message, tl, "GetTotalCountFromTable")
+            WriteToLog(Err.Number, ex.Message, MODULE_NAME, "GetTotalCountFromTable")
         End Try
     End Function
 
