@@ -287,7 +287,7 @@ Partial Public Class ADConnectionManager
             ' On SQL the table name carries the GetSQLTablesName() prefix plus "MainDB". A prefix
             ' "X_" gives [X_MainDBtblADServers]. On Access the bare [tblADServers] is used. In the
             ' query, single quotes in the domain name are doubled so they stay inside the literal.
-            If BackEndDatabase = mGlob.backendDatabase.SQLServer Then ' This fix is for MSA-694
+            If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 strSummaryDB = GetSQLTablesName() & "MainDB"
             End If
 
@@ -426,7 +426,6 @@ Partial Public Class ADConnectionManager
             processupdater.OnProcessStatusUpdate("Enumerating servers for:" & Space(1) & strDomainName)
 
             If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
-                ' This fix is for MSA-694
                 strSummaryDB = GetSQLTablesName() & "MainDB"
             End If
 
@@ -549,7 +548,6 @@ Partial Public Class ADConnectionManager
                     ' still assigned below.
                     Zap("tblADServers", CurrentPath("NTFSSAMain.lst", True), "[Domain Name]=" & Quotes(strDomainName))
                 ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
-                    ' This fix is for MSA-694
                     ZapSQLTable("[" & GetSQLTablesName() & "MainDBtblADServers]", GetSQLDBName(), "[Domain Name]=" & Quotes(strDomainName))
                 End If
             End If
