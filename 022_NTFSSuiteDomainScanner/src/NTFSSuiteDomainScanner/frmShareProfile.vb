@@ -1094,7 +1094,7 @@ L1:
     Private WithEvents statusupdater As New Pelvera.Windows.Application.UI.ProcessStatusUpdater(False)
     Private mShareInfo As ShareProfileInfo
     Dim objDataHandler As New NTFSAuditorManager.DataHandler
-    Dim ob As Object = Nothing
+    Dim objShareDomain As Object = Nothing
     Private _selectedAccountlist As List(Of String)
     Private _selectedDomainName As String
     ''' <summary>
@@ -1190,9 +1190,9 @@ L1:
                     ' above go only into the ConnectAs properties.
                     ADConnectionManager.GetUserNamePasswordForDomain(selectedDomainName, AStr_UserName, AStr_Pwd)
                     blnRetVal = objDomain.CollectCustomizedShares(AStr_UserName, AStr_Pwd, strDomainName, True, EnumMode, strSharestoEnumerate, strComputerNames)
-                    ' ob hands the domain object to statusupdater_ProcessStart, which fills the
+                    ' objShareDomain hands the domain object to statusupdater_ProcessStart, which fills the
                     ' grid from its Query, so it must be set before StartProcess.
-                    ob = objDomain
+                    objShareDomain = objDomain
                     statusupdater.StartProcess(Nothing, "LoadShares", Nothing)
                     cmdRemove.Enabled = (grdFolders.Rows.Count > 0)
                     cmdOK.Enabled = (grdFolders.Rows.Count > 0)
@@ -1555,7 +1555,7 @@ Err_Handler:
         GetReportStatusWithTableName = ReportStatus
     End Function
     ''' <summary>
-    ''' Raised by StartProcess in btnEnumerate_Click; "LoadShares" fills the grid from ob.
+    ''' Raised by StartProcess in btnEnumerate_Click; "LoadShares" fills the grid from objShareDomain.
     ''' </summary>
     Private Sub statusupdater_ProcessStart(ByVal sender As Object, ByVal e As Pelvera.Windows.Application.UI.ProcessStartEventArgs) Handles statusupdater.ProcessStart
 
@@ -1563,7 +1563,7 @@ Err_Handler:
         Select Case e.ProcessName
             Case "LoadShares"
                 'Calling the FillListview Module After Loading the Shares.
-                FillListview(ob)
+                FillListview(objShareDomain)
         End Select
     End Sub
     ''' <summary>
