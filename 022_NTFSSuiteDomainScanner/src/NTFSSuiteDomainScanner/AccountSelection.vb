@@ -173,7 +173,7 @@ Public Class AccountSelection
     ''' </summary>
     Public Function Collect(ByRef varServers As Dictionary(Of String, String), ByVal AppDatapath As String, ByVal ErrorLogFilePath As String) As Boolean
         Dim arrFileNameWithFullPath(), arrDomainNames(), arrPasswords() As String
-        Dim THr, rsAllAccounts, objAccountsRs, rsStatus, rsErrorInfo As Object
+        Dim objARKInfo, rsAllAccounts, objAccountsRs, rsStatus, rsErrorInfo As Object
         arrPasswords = Nothing
         rsAllAccounts = Nothing
         objAccountsRs = Nothing
@@ -230,10 +230,10 @@ Public Class AccountSelection
                 Exit Function
             End If
 
-            THr = CreateObject("NTFSSecSuiteSupport.ARKInfo")
-            THr.bstrInteractive = "Y"
-            THr.ErrorLogFileName = UserProfInfoObject.ErrorLogFileName
-            THr.IsMDB = True
+            objARKInfo = CreateObject("NTFSSecSuiteSupport.ARKInfo")
+            objARKInfo.bstrInteractive = "Y"
+            objARKInfo.ErrorLogFileName = UserProfInfoObject.ErrorLogFileName
+            objARKInfo.IsMDB = True
 
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' The "where 1=2" condition returns the column layout with no rows. Each open must
@@ -245,26 +245,26 @@ Public Class AccountSelection
 
                 ' With SQL Server, the three recordsets are handed to the component and IsMDB is
                 ' cleared. With Access, IsMDB stays True.
-                THr.IsMDB = False
-                THr.rsSQLConnct = objAccountsRs
-                THr.rsStatus = rsStatus
-                THr.rsErrorInfo = rsErrorInfo
+                objARKInfo.IsMDB = False
+                objARKInfo.rsSQLConnct = objAccountsRs
+                objARKInfo.rsStatus = rsStatus
+                objARKInfo.rsErrorInfo = rsErrorInfo
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-                THr.IsMDB = True
+                objARKInfo.IsMDB = True
 
             End If
 
             ' One enumeration per queued server. The Enumeration.ark path is passed for both back
             ' ends.
             For intCount1 = 0 To UBound(arrFileNameWithFullPath)
-                THr.EnumerateObjectsEx(arrFileNameWithFullPath(intCount1), "Enumeration-UserGroups", System.IO.Path.Combine(UserProfInfoObject.AppPath, ENUMERATION), arrDomainNames(intCount1), arrPasswords(intCount1))
+                objARKInfo.EnumerateObjectsEx(arrFileNameWithFullPath(intCount1), "Enumeration-UserGroups", System.IO.Path.Combine(UserProfInfoObject.AppPath, ENUMERATION), arrDomainNames(intCount1), arrPasswords(intCount1))
             Next intCount1
 
         Catch ex As Exception
             AppHelpers.WriteToLogFile(UserProfInfoObject.ErrorLogFileName, Err.Number, Err.Description, MODULE_NAME, "Collect", String.Empty)
         Finally
 
-            THr = Nothing
+            objARKInfo = Nothing
 
             arrFileNameWithFullPath = Nothing
         End Try
