@@ -13,7 +13,7 @@ Partial Public Class frmAccLoadDlg
         Dim typenode As TreeNode
         Dim pConnection = Nothing
         Dim pRecordset = Nothing
-        Dim pcd As Object
+        Dim pRecordConnection As Object
         Dim domainName As String
         If (useParentNode And parentNode IsNot Nothing) Then
             domainName = parentNode.Text
@@ -21,7 +21,7 @@ Partial Public Class frmAccLoadDlg
             domainName = strDomain
         End If
         Dim strQuery As String = String.Empty
-        pcd = Nothing
+        pRecordConnection = Nothing
         Dim pRecord As Object
         pRecord = Nothing
         Dim blnFound As Boolean = False
@@ -40,30 +40,30 @@ Partial Public Class frmAccLoadDlg
         ' Single quotes are doubled for the SQL literal, so O'Neil becomes O''Neil.
         Dim SQLqueryGET As String = strQuery & " where [Domain Name]='" & Replace(domainName, "'", "''") & "'"
 
-        Dim cre As Object
+        Dim objARKInfo As Object
         ' The inventory is filled only when no row exists for this domain. HasData gets the local
         ' file path or the SQL database name, depending on the backend.
         If Not (mGlob.HasData(SQLqueryGET, IIf(ADConnectionManager.BackEndDatabase = 0, mGlob.CurrentPath("NTFSSAMain.lst"), ADConnectionManager.GetSQLDBName()))) Then
-            cre = CreateObject("NTFSSecSuiteSupport.ARKInfo")
-            cre.ErrorLogFileName = mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")
+            objARKInfo = CreateObject("NTFSSecSuiteSupport.ARKInfo")
+            objARKInfo.ErrorLogFileName = mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")
             If ADConnectionManager.BackEndDatabase = 0 Then
-                cre.IsMDB = True
+                objARKInfo.IsMDB = True
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then 'SQL Server
-                cre.IsMDB = False
+                objARKInfo.IsMDB = False
                 ' The "where 1=2" query returns no rows but carries the table's column layout, and
                 ' it is handed to the support object as rsSQLConnct. If it cannot be opened, the
                 ' function exits with True and neither fills the inventory nor lists anything.
-                If Not (mGlob.GetSQLRecordSet(pcd, pRecord, ADConnectionManager.GetSQLDBName(), "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblServers] where 1=2")) Then Exit Function
-                cre.rsSQLConnct = pRecord
+                If Not (mGlob.GetSQLRecordSet(pRecordConnection, pRecord, ADConnectionManager.GetSQLDBName(), "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblServers] where 1=2")) Then Exit Function
+                objARKInfo.rsSQLConnct = pRecord
             End If
             ' The local file path is passed even when the backend is SQL Server.
-            Call cre.GetComputersInDomain(domainName, mGlob.CurrentPath("NTFSSAMain.lst"), 0)
-            ' Only the SQL branch opened pRecord and pcd, so only it closes them.
+            Call objARKInfo.GetComputersInDomain(domainName, mGlob.CurrentPath("NTFSSAMain.lst"), 0)
+            ' Only the SQL branch opened pRecord and pRecordConnection, so only it closes them.
             If ADConnectionManager.BackEndDatabase = 1 Then
                 mGlob.CloseRecordsetEx(pRecord)
-                mGlob.CloseDBConnectionEx(pcd)
+                mGlob.CloseDBConnectionEx(pRecordConnection)
             End If
-            cre = Nothing
+            objARKInfo = Nothing
         End If
         ' The rows are read only after the optional fill, so computers just stored are included.
         If ADConnectionManager.BackEndDatabase = 0 Then
