@@ -1654,20 +1654,20 @@ L1:
         On Error Resume Next
         Dim strFilterCount As Integer
         Dim m As Integer
-        Dim lhd As String
+        Dim strCellValue As String
         Dim RowTempcurr As String()
         If ISEmpty(strAccountName) = False Then
             Err.Clear()
             For strFilterCount = 0 To (objListView.Rows.Count - 1)
                 For m = 0 To (objListView.ColumnCount - 1)
                     If Not (objListView.Rows(strFilterCount).Cells(m).Value = Nothing) Then
-                        lhd = objListView.Rows(strFilterCount).Cells(m).Value.ToString()
+                        strCellValue = objListView.Rows(strFilterCount).Cells(m).Value.ToString()
 
                         If objListView.Rows(strFilterCount).Cells(m).Value.ToString().Contains(" (All Shares)") = True Then
-                            RowTempcurr = lhd.Split("("c)
-                            lhd = RowTempcurr(0).Trim()
+                            RowTempcurr = strCellValue.Split("("c)
+                            strCellValue = RowTempcurr(0).Trim()
                         End If
-                        If String.Equals(lhd, strAccountName, StringComparison.InvariantCultureIgnoreCase) Then
+                        If String.Equals(strCellValue, strAccountName, StringComparison.InvariantCultureIgnoreCase) Then
                             ListItemPresentBR = True
                         End If
                     End If
