@@ -391,8 +391,8 @@ Partial Friend Class ReportExportForm
         Dim blnIncludefilesOwner As Boolean = False
         'Pour stocker le rapport
         Dim objReports As Object
-        Dim fo As Boolean
-        Dim nu As Integer
+        Dim blnClearGrid As Boolean
+        Dim intPathIndex As Integer
         Dim DBTable As String
         Dim strSQL As String
 
@@ -516,20 +516,20 @@ Partial Friend Class ReportExportForm
 
             ' This point is only reached when PrepareSharedFoldersList returned True, so strPath
             ' holds at least one element.
-            For nu = 0 To UBound(strPath)
-                ' fo is True only for index 0, so only the first entry passes True to FillDGrid.
+            For intPathIndex = 0 To UBound(strPath)
+                ' blnClearGrid is True only for index 0, so only the first entry passes True to FillDGrid.
                 ' If that entry is blank, no filled path ever gets True.
-                fo = nu = 0
+                blnClearGrid = intPathIndex = 0
                 ' Blank or whitespace entries are skipped, so they add nothing to the grid.
-                If Not ISEmpty(Trim(strPath(nu))) Then
-                    objReports.PutUNCFolderPathName(strPath(nu))
+                If Not ISEmpty(Trim(strPath(intPathIndex))) Then
+                    objReports.PutUNCFolderPathName(strPath(intPathIndex))
                     strSQL = objReports.Query
-                    FillDGrid(_dataHandler.GGrid, objReports.Query, DBTable, objReports.GetGridHeader, False, fo)
+                    FillDGrid(_dataHandler.GGrid, objReports.Query, DBTable, objReports.GetGridHeader, False, blnClearGrid)
                     ' Only the last non-blank path's table name and query are kept.
                     _lastDbName = DBTable
                     _lastQuery = strSQL
                 End If
-            Next nu
+            Next intPathIndex
 
             objReports = Nothing
 
