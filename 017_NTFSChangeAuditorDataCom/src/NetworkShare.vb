@@ -52,13 +52,13 @@ Public Class NetworkShare
         Dim lTotal As Integer
         Dim lHandle As Integer = 0
         Dim lStatus As Integer
-        Dim lR As Integer
+        Dim lResult As Integer
         Dim lPtr As IntPtr = IntPtr.Zero
         Dim Share1 As SHARE_INFO_1
         Dim ListOfShares As List(Of String)
         Dim K As Integer
         K = 0
-        lR = 0
+        lResult = 0
         Try
             ' A max length of -1 lets the API size the buffer for every entry. The resume
             ' handle is never passed back, so this is one call.
@@ -97,10 +97,10 @@ Public Class NetworkShare
                 Array.Resize(ShareColl, ListOfShares.Count)
                 ListOfShares.CopyTo(ShareColl)
             Else
-                lR = lStatus
+                lResult = lStatus
             End If
         Catch ex As Exception
-            lR = Err.Number
+            lResult = Err.Number
         Finally
             ' Frees the buffer even after an exception. lPtr stays Zero if nothing was
             ' allocated.
@@ -109,7 +109,7 @@ Public Class NetworkShare
 
             End If
         End Try
-        Return lR
+        Return lResult
     End Function
 
 End Class
