@@ -27,7 +27,7 @@ Namespace My
             Me.MainForm = Global.NTFSSecurityManagementSuiteTaskCleaner.Wizards.CleanupUninstallWizard
         End Sub
 
-        Private Sub Application_Shutdown(ByVal e As Object, ByVal o As System.EventArgs) Handles Me.Shutdown
+        Private Sub Application_Shutdown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shutdown
 
             ' Nothing is removed unless _uninstallRequested is True when the application shuts
             ' down.
@@ -58,7 +58,7 @@ Namespace My
 
         End Sub
 
-        Private Sub Application_Startup(ByVal e As Object, ByVal o As Microsoft.VisualBasic.ApplicationServices.StartupEventArgs) Handles Me.Startup
+        Private Sub Application_Startup(ByVal sender As Object, ByVal e As Microsoft.VisualBasic.ApplicationServices.StartupEventArgs) Handles Me.Startup
 
             Environment.CurrentDirectory = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
 
@@ -72,7 +72,7 @@ Namespace My
             ' Cancelling Startup ends the application without showing the wizard. A log writer
             ' that cannot be created or configured stops everything before the process checks run.
             If (InitializeErrorLog() = False) Then
-                o.Cancel = True
+                e.Cancel = True
                 Exit Sub
             End If
 
@@ -81,7 +81,7 @@ Namespace My
             Dim blnResult As Boolean = EnsureApplicationInstanceRunning()
             If blnResult = True Then
                 MessageBox.Show("Uninstall Wizard is unable to proceed as Pelvera NTFS Security Management Suite application is running currently. Close all Pelvera NTFS Security Management Suite application instances and try again.", "Pelvera NTFS Security Management Suite Uninstall Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                o.Cancel = True
+                e.Cancel = True
                 Exit Sub
             End If
             ' This is only a notice. The wizard continues whether or not the service exists.
@@ -155,11 +155,11 @@ Namespace My
 
             Return Result
         End Function
-        Private Sub Application_ThreadException(ByVal e As Object, ByVal o As System.Threading.ThreadExceptionEventArgs)
+        Private Sub Application_ThreadException(ByVal sender As Object, ByVal e As System.Threading.ThreadExceptionEventArgs)
             ' Everything is wrapped so that a failure while reporting an error cannot raise a
             ' second exception from this handler.
             Try
-                Dim ex As Exception = o.Exception
+                Dim ex As Exception = e.Exception
                 MessageBox.Show("The following error occurred: " & vbCrLf & vbCrLf & ex.Message, "Pelvera NTFS Security Management Suite Uninstall Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
                 ' The log write is skipped when no active writer exists; the message box has
@@ -174,10 +174,10 @@ Namespace My
             End Try
         End Sub
 
-        Private Sub Application_UnhandledException(ByVal e As Object, ByVal o As Microsoft.VisualBasic.ApplicationServices.UnhandledExceptionEventArgs) Handles Me.UnhandledException
+        Private Sub Application_UnhandledException(ByVal sender As Object, ByVal e As Microsoft.VisualBasic.ApplicationServices.UnhandledExceptionEventArgs) Handles Me.UnhandledException
 
             Try
-                Dim ex As Exception = o.Exception
+                Dim ex As Exception = e.Exception
                 MessageBox.Show("An unhandled exception occurred: " & vbCrLf & vbCrLf & ex.Message, "Pelvera NTFS Security Management Suite Uninstall Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
                 If ErrorLog.ActiveErrorLogWriter IsNot Nothing Then
