@@ -244,7 +244,7 @@ Public Class Utilities
 
             ' Any nonzero status is turned into the system message text for that Win32 code
             ' and handed back through ErrorMessage.
-            If Sts <> 0 Then
+            If Sts <> NERR_Success Then
                 Dim win32Ex As Win32Exception
                 win32Ex = New Win32Exception(Sts)
                 ErrorMessage = win32Ex.Message
@@ -360,7 +360,7 @@ Public Class Utilities
                 retVal = NetWkstaGetInfo(strComputerName, 100, ptr)
             End If
             ' ErrorMessage carries the system text for the failing status code.
-            If retVal <> 0 Then
+            If retVal <> NERR_Success Then
                 Dim win32Ex As New Win32Exception(retVal)
                 ErrorMessage = win32Ex.Message
                 WriteToLog(Err.Number, "Error occurred while binding to the computer: " & strComputerName & "-" & win32Ex.Message, MODULE_NAME, "GetNetBiosName")
@@ -438,7 +438,7 @@ Public Class Utilities
             End If
             'Check the same condition again
 
-            If Sts <> 0 Then
+            If Sts <> NERR_Success Then
                 Dim win32Ex As Win32Exception
                 win32Ex = New System.ComponentModel.Win32Exception(Sts)
                 strErrorDesc = win32Ex.Message
@@ -463,7 +463,7 @@ Public Class Utilities
             ' After a successful read the IPC$ connection to ServerName is cancelled, even if
             ' this call did not open it. The cancel result replaces SessionStatus and is not
             ' checked.
-            If Sts = 0 Then
+            If Sts = NERR_Success Then
                 Utilities.ClearConnection(ServerName, SessionStatus)
             End If
 
