@@ -25,7 +25,7 @@ Partial Public Module mGlob
         If pidList Then
             ' SHGetPathFromIDList writes into the string it is given, so the buffer must be
             ' allocated to 260 characters before the call.
-            lpBuffer = New String(ChrW(0), 260)
+            lpBuffer = New String(ChrW(0), MAX_PATH)
             SHGetPathFromIDList(pidList, lpBuffer)
             ' The item list returned by SHBrowseForFolder is owned by the caller and must be freed
             ' here once the path has been read.
