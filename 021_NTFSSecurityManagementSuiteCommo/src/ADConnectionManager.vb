@@ -739,7 +739,7 @@ Partial Public Class ADConnectionManager
                         If ATree.FindForm.Name = "frmChooseComputers" Then
                             ' In the computer chooser the key gets a "D" prefix, for example
                             ' domain "CORP" gets key "DCORP", while the text stays "CORP".
-                            RootNode.Name = CStr("D") & CStr(RootNode.Text.ToString())
+                            RootNode.Name = "D" & RootNode.Text
                         End If
 
                     Else
