@@ -26,7 +26,7 @@ ErrHand:
         ' Option 128 is adExecuteNoRecords, so no recordset is built for the delete. An empty
         ' condition deletes every row. The condition is appended as-is after WHERE and must be
         ' valid SQL for the provider.
-        L_AccessConnection.Execute("Delete from " & Astr_TableName & IIf(Len(astrCondition) > 0, " Where " & astrCondition, ""), , CShort(128))
+        L_AccessConnection.Execute("Delete from " & Astr_TableName & IIf(Len(astrCondition) > 0, " Where " & astrCondition, ""), , adExecuteNoRecords)
         CloseConnection(L_AccessConnection)
         DeleteTableRows = True
         Exit Function
@@ -39,7 +39,7 @@ ErrHand:
         Try
             ' If the connection cannot be opened, nothing is deleted and the result stays False.
             If OpenDBConnectionEx(L_AccessConnection, Astr_DbName) = True Then
-                L_AccessConnection.Execute("Delete from " & Astr_TableName & IIf(Len(astrCondition) > 0, " Where " & astrCondition, ""), , CShort(128))
+                L_AccessConnection.Execute("Delete from " & Astr_TableName & IIf(Len(astrCondition) > 0, " Where " & astrCondition, ""), , adExecuteNoRecords)
                 ZapSQLTable = True
             End If
             CloseDBConnectionEx(L_AccessConnection)

@@ -388,7 +388,7 @@ Partial Public Class ADConnectionManager
                             ' Each host is written twice: to the Info table through the recordset
                             ' and to the Dom / StandardDom table here. 128 is ADO
                             ' adExecuteNoRecords, so no recordset is built.
-                            objDomOpenTemp.Execute("Insert into [" & strExecutionTable & "tblDomainSummaryHostsList] ([Domain Name],[Host Name]) " & "values (" & Quotes(strDomainName) & "," & Quotes(strComputerName) & ")", , CShort(128))
+                            objDomOpenTemp.Execute("Insert into [" & strExecutionTable & "tblDomainSummaryHostsList] ([Domain Name],[Host Name]) " & "values (" & Quotes(strDomainName) & "," & Quotes(strComputerName) & ")", , adExecuteNoRecords)
                         End If
 
                     Loop

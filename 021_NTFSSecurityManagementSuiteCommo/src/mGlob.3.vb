@@ -644,7 +644,7 @@ Err_Handle:
         Try
 
             If (OpenDBConnectionEx(objCnSrc, Astr_DbName)) Then
-                objCnSrc.Execute("Delete from " & Astr_TableName & IIf(Len(astrCondition) > 0, " Where " & astrCondition, ""), , CShort(128))
+                objCnSrc.Execute("Delete from " & Astr_TableName & IIf(Len(astrCondition) > 0, " Where " & astrCondition, ""), , adExecuteNoRecords)
                 ZapSQLTable = True
 
             End If

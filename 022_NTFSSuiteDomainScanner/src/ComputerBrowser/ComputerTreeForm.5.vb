@@ -81,7 +81,7 @@ Partial Friend Class ComputerTreeForm
         End If
         If blnFound = True Then
             ' ** Execute SQL
-            ConnObject.Execute(strSQLStatement, , 128)
+            ConnObject.Execute(strSQLStatement, , adExecuteNoRecords)
             ' ** Add new report record
             If blnRecOpen = True Then
                 ReportHostInputRSTObject.AddNew()
@@ -225,7 +225,7 @@ L1:
         ' If the connection fails nothing is deleted or added.
         If blnFound = True Then
             ' ** Execute SQL
-            ConnObject.Execute(strSQLStatement, , 128)
+            ConnObject.Execute(strSQLStatement, , adExecuteNoRecords)
 
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHostInputRSTObject = CreateObject("ADODB.Recordset")

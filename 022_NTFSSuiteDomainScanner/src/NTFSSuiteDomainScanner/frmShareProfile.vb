@@ -875,7 +875,7 @@ Err_Handler:
         If blnOpen = True Then
             ' 128 is ADO's adExecuteNoRecords option, so Execute builds no recordset for the
             ' DELETE.
-            objConnection.Execute("DELETE FROM " & strTablename & " WHERE [Profile Name] = " & Quotes(strProfileName), , CShort(128))
+            objConnection.Execute("DELETE FROM " & strTablename & " WHERE [Profile Name] = " & Quotes(strProfileName), , mGlob.adExecuteNoRecords)
             If ADConnectionManager.BackEndDatabase = 0 Then
                 CloseConnection(objConnection)
             End If
@@ -969,9 +969,9 @@ L1:
         End If
         If blnOpen = True Then
             If ADConnectionManager.BackEndDatabase = 0 Then
-                objConnection.Execute("DELETE FROM [tblShareSavedProfileDetails] WHERE [Profile Name] = " & Quotes(strProfileName), , CShort(128))
+                objConnection.Execute("DELETE FROM [tblShareSavedProfileDetails] WHERE [Profile Name] = " & Quotes(strProfileName), , mGlob.adExecuteNoRecords)
             Else
-                objConnection.Execute("DELETE FROM [" & ADConnectionManager.GetSQLTablesName() & "SCPRSHAREtblShareSavedProfileDetails] WHERE [Profile Name] = " & Quotes(strProfileName), , CShort(128))
+                objConnection.Execute("DELETE FROM [" & ADConnectionManager.GetSQLTablesName() & "SCPRSHAREtblShareSavedProfileDetails] WHERE [Profile Name] = " & Quotes(strProfileName), , mGlob.adExecuteNoRecords)
             End If
         End If
         If ADConnectionManager.BackEndDatabase = 0 Then

@@ -593,8 +593,8 @@ Public Class frmUserProfiles
 
             ' Detail rows are deleted before the profile row. Option 128 is ADO's
             ' adExecuteNoRecords, so no recordset is built for either DELETE.
-            conDB.Execute("DELETE FROM " & strTableName & " WHERE [Profile Name] = " & mGlob.Quotes(strProfileName), , CShort(128))
-            conDB.Execute("DELETE FROM " & strTableName1 & " WHERE [Profile Name] = " & mGlob.Quotes(strProfileName), , CShort(128))
+            conDB.Execute("DELETE FROM " & strTableName & " WHERE [Profile Name] = " & mGlob.Quotes(strProfileName), , mGlob.adExecuteNoRecords)
+            conDB.Execute("DELETE FROM " & strTableName1 & " WHERE [Profile Name] = " & mGlob.Quotes(strProfileName), , mGlob.adExecuteNoRecords)
 
             If ADConnectionManager.BackEndDatabase = 0 Then
                 mGlob.CloseConnection(conDB)
