@@ -1,6 +1,6 @@
 using System;
 using System.Windows.Forms;
-using zrtMD;
+using NtfsSecurityReports;
 using NTFSSecurityManagementSuiteCommon;
 using System.Data;
 using DocumentFormat.OpenXml;
@@ -39,7 +39,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				}
 				// The path is passed by ref, so the validator may rewrite strPath before it is
 				// used below.
-				if (!ah.IsValidUNCPath(ref strPath))
+				if (!ReportHelpers.IsValidUNCPath(ref strPath))
 				{
 					Microsoft.VisualBasic.Interaction.MsgBox("The share/folder UNC path is incorrect.", Microsoft.VisualBasic.MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap);
 
@@ -49,7 +49,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				// ListItemPresent takes the list view by ref, so a local copy is passed and then
 				// written back to the field.
 				System.Windows.Forms.ListView folderList = lvwFolders;
-				bool itemPresent = ah.ListItemPresent(ref folderList, ref strPath);
+				bool itemPresent = ReportHelpers.ListItemPresent(ref folderList, ref strPath);
 				lvwFolders = folderList;
 				if (itemPresent)
 				{
@@ -59,13 +59,13 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				}
 
 				string userAccount = string.Empty;
-				if (!mGlob.GB_FullVersion && ah.GetComputerNameFromUncPath(strPath, ref strComputerName))
+				if (!mGlob.GB_FullVersion && ReportHelpers.GetComputerNameFromUncPath(strPath, ref strComputerName))
 				{
 					// Fills domainName and userAccount. On failure, response may carry error
 					// details for the message below.
-					if (ah.GetComputerDomainName(strComputerName, null, null, true, Handle.ToInt32(), ref domainName, ref userAccount, ref response))
+					if (ReportHelpers.GetComputerDomainName(strComputerName, null, null, true, Handle.ToInt32(), ref domainName, ref userAccount, ref response))
 					{
-						if (ah.ISEmpty(domainName))
+						if (ReportHelpers.ISEmpty(domainName))
 						{
 							Microsoft.VisualBasic.Interaction.MsgBox("Unable to determine the domain to which the computer belongs.", Microsoft.VisualBasic.MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap);
 
@@ -92,11 +92,11 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 						return;
 					}
 				}
-				if (ah.GetComputerNameFromUncPath(strPath, ref strComputerName))
+				if (ReportHelpers.GetComputerNameFromUncPath(strPath, ref strComputerName))
 				{
-					if (ah.GetComputerDomainName(strComputerName, null, null, true, Handle.ToInt32(), ref domainName, ref userAccount, ref response))
+					if (ReportHelpers.GetComputerDomainName(strComputerName, null, null, true, Handle.ToInt32(), ref domainName, ref userAccount, ref response))
 					{
-						if (ah.ISEmpty(domainName))
+						if (ReportHelpers.ISEmpty(domainName))
 						{
 							Microsoft.VisualBasic.Interaction.MsgBox("Unable to determine the domain to which the computer belongs.", Microsoft.VisualBasic.MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap);
 							return;
@@ -118,7 +118,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 
 				// A qualified user name is passed to UpdateFolderList only when both the domain
 				// and the account were found. Otherwise an empty string is passed.
-				if (!ah.ISEmpty(domainName) & !ah.ISEmpty(userAccount))
+				if (!ReportHelpers.ISEmpty(domainName) & !ReportHelpers.ISEmpty(userAccount))
 				{
 					userName = string.Empty;
 					userName = "D" + domainName + "\\" + userAccount;
@@ -343,8 +343,8 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 			{
 				i = 0;
 				prQprZ.Clear();
-				zrtMD.ah.MakeBold(Environment.NewLine, prQprZ);
-				zrtMD.ah.MakeBold("Shared folder(s)/file(s):" + Environment.NewLine, prQprZ);
+				NtfsSecurityReports.ReportHelpers.MakeBold(Environment.NewLine, prQprZ);
+				NtfsSecurityReports.ReportHelpers.MakeBold("Shared folder(s)/file(s):" + Environment.NewLine, prQprZ);
 				// With more than one folder, entries are numbered "1. ", "2. ", and so on. A
 				// single folder is only indented by one space. This else branch reads Items[0], so
 				// it needs at least one folder; with none it throws and the handler logs it.
@@ -355,29 +355,29 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					for (ekk = 0; ekk <= lvwFolders.Items.Count - 1; ekk++)
 					{
 						Str_Value = lvwFolders.Items[ekk].Text;
-						zrtMD.ah.MakeNormal(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(ekk + 1) + "." + Microsoft.VisualBasic.Strings.Space(1) + Str_Value + Environment.NewLine, prQprZ);
+						NtfsSecurityReports.ReportHelpers.MakeNormal(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(ekk + 1) + "." + Microsoft.VisualBasic.Strings.Space(1) + Str_Value + Environment.NewLine, prQprZ);
 
 					}
 				}
 				else
 				{
 					Str_Value = lvwFolders.Items[0].Text;
-					zrtMD.ah.MakeNormal(Microsoft.VisualBasic.Strings.Space(1) + Str_Value + Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeNormal(Microsoft.VisualBasic.Strings.Space(1) + Str_Value + Environment.NewLine, prQprZ);
 				}
-				zrtMD.ah.MakeBold(Environment.NewLine, prQprZ);
-				zrtMD.ah.MakeBold("Accounts:" + Environment.NewLine, prQprZ);
+				NtfsSecurityReports.ReportHelpers.MakeBold(Environment.NewLine, prQprZ);
+				NtfsSecurityReports.ReportHelpers.MakeBold("Accounts:" + Environment.NewLine, prQprZ);
 				i = 1;
 				foreach (ListViewItem item in lvwSelectedAccounts.Items)
 				{
 					objitem = item;
 					ekl = objitem.Text.Trim();
-					zrtMD.ah.MakeNormal(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(i) + "." + Microsoft.VisualBasic.Strings.Space(1) + ekl + Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeNormal(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(i) + "." + Microsoft.VisualBasic.Strings.Space(1) + ekl + Environment.NewLine, prQprZ);
 					i++;
 				}
 				if (ApplyPermissionList.Count > 0)
 				{
-					zrtMD.ah.MakeBold(Environment.NewLine, prQprZ);
-					zrtMD.ah.MakeBold("Permissions:" + Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeBold(Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeBold("Permissions:" + Environment.NewLine, prQprZ);
 					i = 1;
 					foreach (string item in ApplyPermissionList)
 					{
@@ -385,73 +385,73 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 						// more than one.
 						if (ApplyPermissionList.Count > 1)
 						{
-							zrtMD.ah.MakeNormal(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(i) + "." + Microsoft.VisualBasic.Strings.Space(1) + item + Environment.NewLine, prQprZ);
+							NtfsSecurityReports.ReportHelpers.MakeNormal(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(i) + "." + Microsoft.VisualBasic.Strings.Space(1) + item + Environment.NewLine, prQprZ);
 							i++;
 						}
 						else
 						{
-							zrtMD.ah.MakeNormal(Microsoft.VisualBasic.Strings.Space(1) + item + Environment.NewLine, prQprZ);
+							NtfsSecurityReports.ReportHelpers.MakeNormal(Microsoft.VisualBasic.Strings.Space(1) + item + Environment.NewLine, prQprZ);
 						}
 					}
 				}
 
-				zrtMD.ah.MakeBold(Environment.NewLine, prQprZ);
-				zrtMD.ah.MakeBold("Access Control Type:" + Environment.NewLine, prQprZ);
+				NtfsSecurityReports.ReportHelpers.MakeBold(Environment.NewLine, prQprZ);
+				NtfsSecurityReports.ReportHelpers.MakeBold("Access Control Type:" + Environment.NewLine, prQprZ);
 				// If neither option is checked, the header is written with no value under it.
 				if (hhe.Checked)
 				{
-					zrtMD.ah.MakeNormal("Allow" + Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeNormal("Allow" + Environment.NewLine, prQprZ);
 				}
 				else if (hhd.Checked)
 				{
-					zrtMD.ah.MakeNormal("Deny" + Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeNormal("Deny" + Environment.NewLine, prQprZ);
 				}
-				zrtMD.ah.MakeBold(Environment.NewLine, prQprZ);
-				zrtMD.ah.MakeBold("Apply to:" + Environment.NewLine, prQprZ);
-                zrtMD.ah.MakeNormal(Microsoft.VisualBasic.Strings.Space(1) + hgy.Text.ToString() + Environment.NewLine, prQprZ);
+				NtfsSecurityReports.ReportHelpers.MakeBold(Environment.NewLine, prQprZ);
+				NtfsSecurityReports.ReportHelpers.MakeBold("Apply to:" + Environment.NewLine, prQprZ);
+                NtfsSecurityReports.ReportHelpers.MakeNormal(Microsoft.VisualBasic.Strings.Space(1) + hgy.Text.ToString() + Environment.NewLine, prQprZ);
                 if (hgx.CheckState == CheckState.Checked)
 				{
-					zrtMD.ah.MakeNormal(Microsoft.VisualBasic.Strings.Space(1) + "(Apply these Permission to this objects and /or containers within this container only.)" + Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeNormal(Microsoft.VisualBasic.Strings.Space(1) + "(Apply these Permission to this objects and /or containers within this container only.)" + Environment.NewLine, prQprZ);
 				}
-				zrtMD.ah.MakeBold(Environment.NewLine, prQprZ);
-				zrtMD.ah.MakeBold("Assignment Rule:" + Environment.NewLine, prQprZ);
+				NtfsSecurityReports.ReportHelpers.MakeBold(Environment.NewLine, prQprZ);
+				NtfsSecurityReports.ReportHelpers.MakeBold("Assignment Rule:" + Environment.NewLine, prQprZ);
 
 				if (BIrWZZ.Checked)
 				{
-					zrtMD.ah.MakeNormal("1." + Microsoft.VisualBasic.Strings.Space(1) + "Remove all existing Accounts and Replace with the selected Accounts and Permissions." + Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeNormal("1." + Microsoft.VisualBasic.Strings.Space(1) + "Remove all existing Accounts and Replace with the selected Accounts and Permissions." + Environment.NewLine, prQprZ);
 				}
 				else if (ZsnyvZ.Checked)
 				{
-					zrtMD.ah.MakeNormal("1." + Microsoft.VisualBasic.Strings.Space(1) + "Replace the Account's existing Permissions with the new permissions, If the selected Account already exist in the permissions list" + Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeNormal("1." + Microsoft.VisualBasic.Strings.Space(1) + "Replace the Account's existing Permissions with the new permissions, If the selected Account already exist in the permissions list" + Environment.NewLine, prQprZ);
 				}
 				else if (UxodsZ.Checked)
 				{
-					zrtMD.ah.MakeNormal("1." + Microsoft.VisualBasic.Strings.Space(1) + "Add the new Permissions to the Account's existing permissions, If the selected Account already exist in the permissions list" + Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeNormal("1." + Microsoft.VisualBasic.Strings.Space(1) + "Add the new Permissions to the Account's existing permissions, If the selected Account already exist in the permissions list" + Environment.NewLine, prQprZ);
 				}
 
 				if (hgw.CheckState == CheckState.Checked)
 				{
-					zrtMD.ah.MakeNormal("2." + Microsoft.VisualBasic.Strings.Space(1) + "Replace all the child object existing permissions with the inheritable permissions from this object " + Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeNormal("2." + Microsoft.VisualBasic.Strings.Space(1) + "Replace all the child object existing permissions with the inheritable permissions from this object " + Environment.NewLine, prQprZ);
 				}
 				if (hhs.Checked)
 				{
-					zrtMD.ah.MakeNormal("2." + Microsoft.VisualBasic.Strings.Space(1) + "Also apply the above to subfolders and files that do not have inheritance set (non-inherited folders and files)" + Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeNormal("2." + Microsoft.VisualBasic.Strings.Space(1) + "Also apply the above to subfolders and files that do not have inheritance set (non-inherited folders and files)" + Environment.NewLine, prQprZ);
 				}
 				if (hho.CheckState == CheckState.Checked)
 				{
-					zrtMD.ah.MakeBold(Environment.NewLine, prQprZ);
-					zrtMD.ah.MakeBold("Inheritance Rule:" + Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeBold(Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeBold("Inheritance Rule:" + Environment.NewLine, prQprZ);
 					if (hhb.Checked)
 					{
-						zrtMD.ah.MakeNormal("Allow Inherited permissions from the current object's parent" + Environment.NewLine, prQprZ);
+						NtfsSecurityReports.ReportHelpers.MakeNormal("Allow Inherited permissions from the current object's parent" + Environment.NewLine, prQprZ);
 					}
 					else if (EF2Sk.Checked)
 					{
-						zrtMD.ah.MakeNormal("Copy Inherited permissions from the current object's parent" + Environment.NewLine, prQprZ);
+						NtfsSecurityReports.ReportHelpers.MakeNormal("Copy Inherited permissions from the current object's parent" + Environment.NewLine, prQprZ);
 					}
 					else if (vVh9m.Checked)
 					{
-						zrtMD.ah.MakeNormal("Remove Inherited permissions from the current object's parent" + Environment.NewLine, prQprZ);
+						NtfsSecurityReports.ReportHelpers.MakeNormal("Remove Inherited permissions from the current object's parent" + Environment.NewLine, prQprZ);
 					}
 				}
 			}
@@ -492,23 +492,23 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 			if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 0)
 			{
 				Cn = RuntimeHelpers.GetObjectValue(Microsoft.VisualBasic.Interaction.CreateObject("ADODB.Connection", ""));
-				foundresult = ah.OpenConnection(ref Cn, zrtMD.TEFMsZ.GObj_DataHandler.DbName("Power Search"));
+				foundresult = ReportHelpers.OpenConnection(ref Cn, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Power Search"));
 			}
 			else if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 1)
 			{
-				foundresult = ah.OpenDBConnectionEx(ref Cn, zrtMD.TEFMsZ.GObj_DataHandler.SingleSQLDbName("Power Search"));
-				strTablePrefix = zrtMD.TEFMsZ.GObj_DataHandler.GetTableResName("Power Search");
+				foundresult = ReportHelpers.OpenDBConnectionEx(ref Cn, NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"));
+				strTablePrefix = NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Power Search");
 			}
 			if (foundresult)
 			{
 				if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 0)
 				{
                     Rs = RuntimeHelpers.GetObjectValue(Microsoft.VisualBasic.Interaction.CreateObject("ADODB.Recordset", ""));
-					Exists = ah.OpenRecordSet(ref Rs, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " + ah.Quotes(TaskName) + " And [Enum Object Type] = " + ah.Quotes(ObjectType), RuntimeHelpers.GetObjectValue(Cn), ah.an.adOpenForwardOnly, ah.ao.adLockReadOnly);
+					Exists = ReportHelpers.OpenRecordSet(ref Rs, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " + ReportHelpers.Quotes(TaskName) + " And [Enum Object Type] = " + ReportHelpers.Quotes(ObjectType), RuntimeHelpers.GetObjectValue(Cn), ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly);
 				}
 				else if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 1)
 				{
-					Exists = mGlob.OpenRecordsetEx(ref Cn, ref Rs, "Select * from [" + strTablePrefix + "tblHostsListForObjectEnum] where [TaskName] = " + ah.Quotes(TaskName) + " And [Enum Object Type] = " + ah.Quotes(ObjectType));
+					Exists = mGlob.OpenRecordsetEx(ref Cn, ref Rs, "Select * from [" + strTablePrefix + "tblHostsListForObjectEnum] where [TaskName] = " + ReportHelpers.Quotes(TaskName) + " And [Enum Object Type] = " + ReportHelpers.Quotes(ObjectType));
 
 				}
 				if (Exists)
@@ -524,8 +524,8 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 						}
 						// Status rows store the source as a UNC host, such as "\\PC", so the
 						// prefix is added before matching.
-						string sSQL = "Select * from [" + strTablePrefix + "tblStatus] where [Src] = " + ah.Quotes(@"\\" + ComputerName) + "  And [ReportName] = " + ah.Quotes(strReportPath);
-						if (!ah.HasData(ref sSQL, ref ReportPath))
+						string sSQL = "Select * from [" + strTablePrefix + "tblStatus] where [Src] = " + ReportHelpers.Quotes(@"\\" + ComputerName) + "  And [ReportName] = " + ReportHelpers.Quotes(strReportPath);
+						if (!ReportHelpers.HasData(ref sSQL, ref ReportPath))
 						{
 							bRet = true;
 							// Breaking out still falls through to the recordset and connection
@@ -538,21 +538,21 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 0)
 					{
 						bool closeObject = true;
-						ah.CloseRecordset(ref Rs, ref closeObject);
+						ReportHelpers.CloseRecordset(ref Rs, ref closeObject);
 					}
 					else
 					{
-						ah.CloseRecordsetEx(ref Rs);
+						ReportHelpers.CloseRecordsetEx(ref Rs);
 					}
 				}
 
 				if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 0)
 				{
-					ah.CloseConnection(ref Cn);
+					ReportHelpers.CloseConnection(ref Cn);
 				}
 				else
 				{
-					ah.CloseDBConnectionEx(ref Cn);
+					ReportHelpers.CloseDBConnectionEx(ref Cn);
 				}
 			}
 
@@ -574,12 +574,12 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 			DomainInfoList = new System.Collections.Generic.List<DomainUserNameandPasswordInfo>();
 			// The shared data handler's resource and tab are set before it is handed to the
 			// enumerator.
-			zrtMD.TEFMsZ.GObj_DataHandler.GStr_Resource = "Reports";
-			zrtMD.TEFMsZ.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares";
+			NtfsSecurityReports.StartupModule.GObj_DataHandler.GStr_Resource = "Reports";
+			NtfsSecurityReports.StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares";
 			objEnumerator = new NTFSAuditorManager.Enumerator();
 			{
 				var withBlock = objEnumerator;
-				withBlock.GObj_DataHandler = zrtMD.TEFMsZ.GObj_DataHandler;
+				withBlock.GObj_DataHandler = NtfsSecurityReports.StartupModule.GObj_DataHandler;
 				if (FoldersCollection != null)
 				{
 					if (FoldersCollection.Count > 0)
@@ -613,18 +613,18 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 						udtDomainInfo = new DomainUserNameandPasswordInfo();
 						// Returns the credential entry for this host. DomainInfoList keeps the
 						// same order as FoldersCollection.
-						udtDomainInfo = ah.GetComputerDomainNameUserNamePasswordList(Host, Handle.ToInt32(), userAccount);
+						udtDomainInfo = ReportHelpers.GetComputerDomainNameUserNamePasswordList(Host, Handle.ToInt32(), userAccount);
 						DomainInfoList.Add(udtDomainInfo);
 					}
 					// The enumerator's tables are checked for the active backend only after all
 					// credentials are collected and before CollectFolderWithDictionary runs.
 					if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 0)
 					{
-						zrtMD.TEFMsZ.GObj_DataHandler.CheckDb("Enumerator");
+						NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckDb("Enumerator");
 					}
 					else if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 1)
 					{
-						zrtMD.TEFMsZ.GObj_DataHandler.CheckSQLDBTables("Enumerator");
+						NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator");
 					}
 					// This still runs when FoldersCollection is empty, with an empty
 					// DomainInfoList. Only a null collection skips it.

@@ -38,7 +38,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				{
 					sFolderPath = Microsoft.VisualBasic.Strings.Mid(sFolderPath, 1, checked(Microsoft.VisualBasic.Strings.Len(sFolderPath) - 1));
 				}
-				if (!zrtMD.ah.IsValidUNCPath(ref sFolderPath))
+				if (!NtfsSecurityReports.ReportHelpers.IsValidUNCPath(ref sFolderPath))
 				{
 					Microsoft.VisualBasic.Interaction.MsgBox("The shared folder/file UNC path is incorrect.", Microsoft.VisualBasic.MsgBoxStyle.Exclamation, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap);
 					return;
@@ -48,7 +48,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				// The list is copied into a local, passed by ref, and then assigned back, so any
 				// replacement made by the callee reaches the form.
 				System.Windows.Forms.ListView objFolderList = lvwFolders;
-				bool blnItemPresent = zrtMD.ah.ListItemPresent(ref objFolderList, ref sFolderPath);
+				bool blnItemPresent = NtfsSecurityReports.ReportHelpers.ListItemPresent(ref objFolderList, ref sFolderPath);
 				lvwFolders = objFolderList;
 				if (blnItemPresent)
 				{
@@ -59,13 +59,13 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				// Both operands of the non-short-circuit & are always evaluated, so
 				// GetComputerNameFromUncPath runs and fills sComputerName even when GB_FullVersion
 				// is true. The domain checks inside this branch apply only when it is false.
-				if (!NTFSSecurityManagementSuiteCommon.mGlob.GB_FullVersion & zrtMD.ah.GetComputerNameFromUncPath(sFolderPath, ref sComputerName))
+				if (!NTFSSecurityManagementSuiteCommon.mGlob.GB_FullVersion & NtfsSecurityReports.ReportHelpers.GetComputerNameFromUncPath(sFolderPath, ref sComputerName))
 				{
 					// Outside the full version, a path is refused when its computer's domain
 					// cannot be resolved or resolves to an empty name.
-					if (zrtMD.ah.GetComputerDomainName(sComputerName, null, null, true, this.Handle.ToInt32(), ref sDomainName, ref sHostName, ref objError))
+					if (NtfsSecurityReports.ReportHelpers.GetComputerDomainName(sComputerName, null, null, true, this.Handle.ToInt32(), ref sDomainName, ref sHostName, ref objError))
 					{
-						if (zrtMD.ah.ISEmpty(sDomainName))
+						if (NtfsSecurityReports.ReportHelpers.ISEmpty(sDomainName))
 						{
 							Microsoft.VisualBasic.Interaction.MsgBox("Unable to determine the domain to which the computer belongs.", Microsoft.VisualBasic.MsgBoxStyle.Exclamation, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap);
 							return;
@@ -87,14 +87,14 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				}
 				// The name and domain are looked up again for every version, because the domain
 				// key below is built from this second lookup.
-				zrtMD.ah.GetComputerNameFromUncPath(sFolderPath, ref sComputerName);
+				NtfsSecurityReports.ReportHelpers.GetComputerNameFromUncPath(sFolderPath, ref sComputerName);
 				
-				zrtMD.ah.GetComputerDomainName(sComputerName, null, null, true, this.Handle.ToInt32(), ref sDomainName, ref sHostName, ref objError);
+				NtfsSecurityReports.ReportHelpers.GetComputerDomainName(sComputerName, null, null, true, this.Handle.ToInt32(), ref sDomainName, ref sHostName, ref objError);
 				
 				// A key is built only when both the domain and the host are known. For example,
 				// domain CORP and host FS01 give "DCORP\FS01". Otherwise the folder is added with
 				// an empty key.
-				if (!zrtMD.ah.ISEmpty(sDomainName) & !zrtMD.ah.ISEmpty(sHostName))
+				if (!NtfsSecurityReports.ReportHelpers.ISEmpty(sDomainName) & !NtfsSecurityReports.ReportHelpers.ISEmpty(sHostName))
 				{
 					sDomainKey = string.Empty;
 					sDomainKey = "D" + sDomainName + "\\" + sHostName;
@@ -637,12 +637,12 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				
 				// LockWindowUpdate(0) releases any window update lock, so the form redraws
 				// normally afterwards.
-				zrtMD.ah.LockWindowUpdate(0);
+				NtfsSecurityReports.ReportHelpers.LockWindowUpdate(0);
 				
 				DialogResult = System.Windows.Forms.DialogResult.OK;
 				
 				System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default;
-				zrtMD.ah.LockWindowUpdate(0);
+				NtfsSecurityReports.ReportHelpers.LockWindowUpdate(0);
 			}
 			catch (System.Exception ex)
 			{
@@ -679,23 +679,23 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 			if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 0)
 			{
 				objConn = Microsoft.VisualBasic.Interaction.CreateObject("ADODB.Connection", "");
-				blnRslt1 = zrtMD.ah.OpenConnection(ref objConn, zrtMD.TEFMsZ.GObj_DataHandler.DbName("Power Search"));
+				blnRslt1 = NtfsSecurityReports.ReportHelpers.OpenConnection(ref objConn, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Power Search"));
 			}
 			else if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 1)
 			{
-				blnRslt1 = zrtMD.ah.OpenDBConnectionEx(ref objConn, zrtMD.TEFMsZ.GObj_DataHandler.SingleSQLDbName("Power Search"));
-				sSQLQuery = zrtMD.TEFMsZ.GObj_DataHandler.GetTableResName("Power Search");
+				blnRslt1 = NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(ref objConn, NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"));
+				sSQLQuery = NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Power Search");
 			}
 			if (blnRslt1)
 			{
 				if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 0)
 				{
 					objRs = Microsoft.VisualBasic.Interaction.CreateObject("ADODB.Recordset", "");
-					blnRecordExist = zrtMD.ah.OpenRecordSet(ref objRs, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " + zrtMD.ah.Quotes(sDynamicathourizationReportname) + " And [Enum Object Type] = " + zrtMD.ah.Quotes(strenumobjtype), objConn, zrtMD.ah.an.adOpenForwardOnly, zrtMD.ah.ao.adLockReadOnly);
+					blnRecordExist = NtfsSecurityReports.ReportHelpers.OpenRecordSet(ref objRs, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " + NtfsSecurityReports.ReportHelpers.Quotes(sDynamicathourizationReportname) + " And [Enum Object Type] = " + NtfsSecurityReports.ReportHelpers.Quotes(strenumobjtype), objConn, NtfsSecurityReports.ReportHelpers.CursorTypes.adOpenForwardOnly, NtfsSecurityReports.ReportHelpers.LockTypes.adLockReadOnly);
 				}
 				else if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 1)
 				{
-					blnRecordExist = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(ref objConn, ref objRs, "Select * from [" + sSQLQuery + "tblHostsListForObjectEnum] where [TaskName] = " + zrtMD.ah.Quotes(sDynamicathourizationReportname) + " And [Enum Object Type] = " + zrtMD.ah.Quotes(strenumobjtype));
+					blnRecordExist = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(ref objConn, ref objRs, "Select * from [" + sSQLQuery + "tblHostsListForObjectEnum] where [TaskName] = " + NtfsSecurityReports.ReportHelpers.Quotes(sDynamicathourizationReportname) + " And [Enum Object Type] = " + NtfsSecurityReports.ReportHelpers.Quotes(strenumobjtype));
 				}
 				if (blnRecordExist)
 				{
@@ -712,10 +712,10 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 						
 						
 						//'Source
-						string sSQLQuery1 = "Select * from [" + sSQLQuery + "tblStatus] where [Src] = " + zrtMD.ah.Quotes("\\\\" + strEnumobjTypeHostName) + "  And [ReportName] = " + zrtMD.ah.Quotes(enumobjtype);
+						string sSQLQuery1 = "Select * from [" + sSQLQuery + "tblStatus] where [Src] = " + NtfsSecurityReports.ReportHelpers.Quotes("\\\\" + strEnumobjTypeHostName) + "  And [ReportName] = " + NtfsSecurityReports.ReportHelpers.Quotes(enumobjtype);
 						// strhostname is passed by ref to HasData on each check. The scan stops at
 						// the first host without status data.
-						if (!zrtMD.ah.HasData(ref sSQLQuery1, ref strhostname))
+						if (!NtfsSecurityReports.ReportHelpers.HasData(ref sSQLQuery1, ref strhostname))
 						{
 							blnCheckNameExist = true;
 							break;
@@ -729,20 +729,20 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 0)
 					{
 						bool tmpBool = true;
-						zrtMD.ah.CloseRecordset(ref objRs, ref tmpBool);
+						NtfsSecurityReports.ReportHelpers.CloseRecordset(ref objRs, ref tmpBool);
 					}
 					else
 					{
-						zrtMD.ah.CloseRecordsetEx(ref objRs);
+						NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(ref objRs);
 					}
 				}
 				if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 0)
 				{
-					zrtMD.ah.CloseConnection(ref objConn);
+					NtfsSecurityReports.ReportHelpers.CloseConnection(ref objConn);
 				}
 				else
 				{
-					zrtMD.ah.CloseDBConnectionEx(ref objConn);
+					NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(ref objConn);
 				}
 			}
 			functionReturnValue = blnCheckNameExist;
@@ -761,10 +761,10 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 			lstDomainUserNamePassword = new List<NTFSSecurityManagementSuiteCommon.DomainUserNameandPasswordInfo>();
 			
 			// The data handler's resource and tab are set before it is handed to the enumerator.
-			zrtMD.TEFMsZ.GObj_DataHandler.GStr_Resource = "Reports";
-			zrtMD.TEFMsZ.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares";
+			NtfsSecurityReports.StartupModule.GObj_DataHandler.GStr_Resource = "Reports";
+			NtfsSecurityReports.StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares";
 			fobjEnumerator = new NTFSAuditorManager.Enumerator();
-			fobjEnumerator.GObj_DataHandler = zrtMD.TEFMsZ.GObj_DataHandler;
+			fobjEnumerator.GObj_DataHandler = NtfsSecurityReports.StartupModule.GObj_DataHandler;
 			if (lsHostList != null)
 			{
 				if (lsHostList.Count > 0)
@@ -800,7 +800,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 						}
 						// username and password are read from the recordset
 						fobjDomainUserNamePassword = new NTFSSecurityManagementSuiteCommon.DomainUserNameandPasswordInfo();
-						fobjDomainUserNamePassword = zrtMD.ah.GetComputerDomainNameUserNamePasswordList(strDomainName, this.Handle.ToInt32(), struser);
+						fobjDomainUserNamePassword = NtfsSecurityReports.ReportHelpers.GetComputerDomainNameUserNamePasswordList(strDomainName, this.Handle.ToInt32(), struser);
 						lstDomainUserNamePassword.Add(fobjDomainUserNamePassword);
 					}
 				}
@@ -809,11 +809,11 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				// are collected.
 				if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 0)
 				{
-					zrtMD.TEFMsZ.GObj_DataHandler.CheckDb("Enumerator");
+					NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckDb("Enumerator");
 				}
 				else if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 1)
 				{
-					zrtMD.TEFMsZ.GObj_DataHandler.CheckSQLDBTables("Enumerator");
+					NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator");
 				}
 				fobjEnumerator.CollectFolderWithDictionary(ref lstDomainUserNamePassword, false);
 			}

@@ -105,28 +105,28 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                 string sPermission, sfolder, sSID, sAccount; ;
                 ListViewItem objlistviewitem;
                 rtbSummary.Clear();
-                zrtMD.ah.MakeBold("\r\n", rtbSummary);
-                zrtMD.ah.MakeBold("Selected Revoke Mode:" + "\r\n", rtbSummary);
+                NtfsSecurityReports.ReportHelpers.MakeBold("\r\n", rtbSummary);
+                NtfsSecurityReports.ReportHelpers.MakeBold("Selected Revoke Mode:" + "\r\n", rtbSummary);
                 if (RevokeMode == 0)
-                    zrtMD.ah.MakeNormal("Revoke all existing accounts and their permissions from the selected shared folder(s)/file(s)." + "\r\n", rtbSummary);
+                    NtfsSecurityReports.ReportHelpers.MakeNormal("Revoke all existing accounts and their permissions from the selected shared folder(s)/file(s)." + "\r\n", rtbSummary);
                 else
-                    zrtMD.ah.MakeNormal("Revoke the selected set of accounts and their permissions from the selected shared folder(s)/file(s)." + "\r\n", rtbSummary);
+                    NtfsSecurityReports.ReportHelpers.MakeNormal("Revoke the selected set of accounts and their permissions from the selected shared folder(s)/file(s)." + "\r\n", rtbSummary);
                 if (chkIncludeSubFolder.Checked == true)
-                    zrtMD.ah.MakeNormal("Apply to sub-folders." + "\r\n", rtbSummary);
+                    NtfsSecurityReports.ReportHelpers.MakeNormal("Apply to sub-folders." + "\r\n", rtbSummary);
                 i = 0;
                 // The filter lists are copied onto objPermissionManagerinfo even when they are
                 // empty, so that object always matches what the summary shows.
                 objPermissionManagerinfo.SearchStartStringList = SearchStartStringlist;
                 if (SearchStartStringlist.Count != 0)
                 {
-                    zrtMD.ah.MakeNormal("Revoke sub-folders that starts with: \r\n", rtbSummary);
+                    NtfsSecurityReports.ReportHelpers.MakeNormal("Revoke sub-folders that starts with: \r\n", rtbSummary);
                     // Each numbered block restarts at 1. For example, two start strings print as
                     // "1. x" and "2. y".
                     i = 1;
                     foreach (var sfolder_loopVariable in SearchStartStringlist)
                     {
                         sfolder = sfolder_loopVariable;
-                        zrtMD.ah.MakeNormal(Conversions.ToString(i) + "." + Strings.Space(1) + sfolder + "\r\n", rtbSummary);
+                        NtfsSecurityReports.ReportHelpers.MakeNormal(Conversions.ToString(i) + "." + Strings.Space(1) + sfolder + "\r\n", rtbSummary);
                         i = i + 1;
                     }
                 }
@@ -134,61 +134,61 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                 objPermissionManagerinfo.SearchEndStringList = SearchEndStringlist;
                 if (SearchEndStringlist.Count != 0)
                 {
-                    zrtMD.ah.MakeNormal("Revoke sub-folders that ends with: \r\n", rtbSummary);
+                    NtfsSecurityReports.ReportHelpers.MakeNormal("Revoke sub-folders that ends with: \r\n", rtbSummary);
                     i = 1;
                     foreach (var sfolder_loopVariable in SearchEndStringlist)
                     {
                         sfolder = sfolder_loopVariable;
-                        zrtMD.ah.MakeNormal(Conversions.ToString(i) + "." + Strings.Space(1) + sfolder + "\r\n", rtbSummary);
+                        NtfsSecurityReports.ReportHelpers.MakeNormal(Conversions.ToString(i) + "." + Strings.Space(1) + sfolder + "\r\n", rtbSummary);
                         i = i + 1;
                     }
                 }
                 // Only the first flag that is set is described. The suffix is appended directly
                 // after Subfolderlevel, with no space between them.
                 if (ApplyUptoNlevel == true)
-                    zrtMD.ah.MakeNormal("Apply upto " + Subfolderlevel + RevokeSuffix + " level(s) of sub-folder(s) in the shared folder" + "\r\n", rtbSummary);
+                    NtfsSecurityReports.ReportHelpers.MakeNormal("Apply upto " + Subfolderlevel + RevokeSuffix + " level(s) of sub-folder(s) in the shared folder" + "\r\n", rtbSummary);
                 else if (ApplyonNlevel == true)
-                    zrtMD.ah.MakeNormal("Apply only on " + Subfolderlevel + RevokeSuffix + " level of sub-folder(s) in the shared folder" + "\r\n", rtbSummary);
+                    NtfsSecurityReports.ReportHelpers.MakeNormal("Apply only on " + Subfolderlevel + RevokeSuffix + " level of sub-folder(s) in the shared folder" + "\r\n", rtbSummary);
                 else if (ApplyafterNlevel == true)
-                    zrtMD.ah.MakeNormal("Apply after " + Subfolderlevel + RevokeSuffix + " level(s) of sub-folder(s) in the shared folder" + "\r\n", rtbSummary);
+                    NtfsSecurityReports.ReportHelpers.MakeNormal("Apply after " + Subfolderlevel + RevokeSuffix + " level(s) of sub-folder(s) in the shared folder" + "\r\n", rtbSummary);
                 else if (ApplyLeafNodes == true)
-                    zrtMD.ah.MakeNormal("Revoke accounts only from all leaf nodes in the shared folder" + "\r\n", rtbSummary);
+                    NtfsSecurityReports.ReportHelpers.MakeNormal("Revoke accounts only from all leaf nodes in the shared folder" + "\r\n", rtbSummary);
                 if (chkIncludeFiles.Checked == true)
-                    zrtMD.ah.MakeNormal("Include files present inside folders. " + "\r\n", rtbSummary);
-                zrtMD.ah.MakeBold("\r\n", rtbSummary);
-                zrtMD.ah.MakeBold("Selected shared folder(s)/file(s):" + "\r\n", rtbSummary);
+                    NtfsSecurityReports.ReportHelpers.MakeNormal("Include files present inside folders. " + "\r\n", rtbSummary);
+                NtfsSecurityReports.ReportHelpers.MakeBold("\r\n", rtbSummary);
+                NtfsSecurityReports.ReportHelpers.MakeBold("Selected shared folder(s)/file(s):" + "\r\n", rtbSummary);
                 int loopTo = lvwFolders.Items.Count - 1;
                 for (i = 0; i <= loopTo; i++)
                 {
                     sfolder = lvwFolders.Items[i].Text;
-                    zrtMD.ah.MakeNormal(Conversions.ToString(i + 1) + "." + Strings.Space(1) + sfolder + "\r\n", rtbSummary);
+                    NtfsSecurityReports.ReportHelpers.MakeNormal(Conversions.ToString(i + 1) + "." + Strings.Space(1) + sfolder + "\r\n", rtbSummary);
                 }
                 // In revoke-all mode the summary ends after the path list, because account and
                 // permission choices do not apply.
                 if (RevokeMode == 0)
                     return;
-                zrtMD.ah.MakeBold("\r\n", rtbSummary);
-                zrtMD.ah.MakeBold("Accounts selection mode:" + "\r\n", rtbSummary);
+                NtfsSecurityReports.ReportHelpers.MakeBold("\r\n", rtbSummary);
+                NtfsSecurityReports.ReportHelpers.MakeBold("Accounts selection mode:" + "\r\n", rtbSummary);
                 if (radAllAccounts.Checked == true)
-                    zrtMD.ah.MakeNormal("All existing explicit accounts." + "\r\n", rtbSummary);
+                    NtfsSecurityReports.ReportHelpers.MakeNormal("All existing explicit accounts." + "\r\n", rtbSummary);
                 else if (optOrphanedSIDRemoval.Checked == true)
                 {
-                    zrtMD.ah.MakeNormal("Orphaned SIDs." + "\r\n", rtbSummary);
-                    zrtMD.ah.MakeBold("\r\n", rtbSummary);
-                    zrtMD.ah.MakeBold("SIDs:" + "\r\n", rtbSummary);
+                    NtfsSecurityReports.ReportHelpers.MakeNormal("Orphaned SIDs." + "\r\n", rtbSummary);
+                    NtfsSecurityReports.ReportHelpers.MakeBold("\r\n", rtbSummary);
+                    NtfsSecurityReports.ReportHelpers.MakeBold("SIDs:" + "\r\n", rtbSummary);
                     i = 1;
                     foreach (var sSID_loopVariable in SelectedOrphanedSID)
                     {
                         sSID = sSID_loopVariable;
-                        zrtMD.ah.MakeNormal(Conversions.ToString(i) + "." + Strings.Space(1) + sSID + "\r\n", rtbSummary);
+                        NtfsSecurityReports.ReportHelpers.MakeNormal(Conversions.ToString(i) + "." + Strings.Space(1) + sSID + "\r\n", rtbSummary);
                         i = i + 1;
                     }
                 }
                 else
                 {
-                    zrtMD.ah.MakeNormal("Selected accounts." + "\r\n", rtbSummary);
-                    zrtMD.ah.MakeBold("\r\n", rtbSummary);
-                    zrtMD.ah.MakeBold("Accounts:" + "\r\n", rtbSummary);
+                    NtfsSecurityReports.ReportHelpers.MakeNormal("Selected accounts." + "\r\n", rtbSummary);
+                    NtfsSecurityReports.ReportHelpers.MakeBold("\r\n", rtbSummary);
+                    NtfsSecurityReports.ReportHelpers.MakeBold("Accounts:" + "\r\n", rtbSummary);
                     i = 1;
                     // Account names come from the item Text, trimmed, which is the same value
                     // cmdExec_Click sends for revocation.
@@ -196,46 +196,46 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     {
                         objlistviewitem = objlistviewitem_loopVariable;
                         sAccount = objlistviewitem.Text.Trim();
-                        zrtMD.ah.MakeNormal(Conversions.ToString(i) + "." + Strings.Space(1) + sAccount + "\r\n", rtbSummary);
+                        NtfsSecurityReports.ReportHelpers.MakeNormal(Conversions.ToString(i) + "." + Strings.Space(1) + sAccount + "\r\n", rtbSummary);
                         i = i + 1;
                     }
                 }
 
-                zrtMD.ah.MakeBold("\r\n", rtbSummary);
-                zrtMD.ah.MakeBold("Permissions selection mode:" + "\r\n", rtbSummary);
+                NtfsSecurityReports.ReportHelpers.MakeBold("\r\n", rtbSummary);
+                NtfsSecurityReports.ReportHelpers.MakeBold("Permissions selection mode:" + "\r\n", rtbSummary);
                 if (chkAppyDACL.Checked == true)
                 {
                     if (chkExactPermissionMatch.Checked == true)
-                        zrtMD.ah.MakeNormal("Selected permissions with exact permissions match" + "\r\n", rtbSummary);
+                        NtfsSecurityReports.ReportHelpers.MakeNormal("Selected permissions with exact permissions match" + "\r\n", rtbSummary);
                     else
-                        zrtMD.ah.MakeNormal("Selected permissions" + "\r\n", rtbSummary);
+                        NtfsSecurityReports.ReportHelpers.MakeNormal("Selected permissions" + "\r\n", rtbSummary);
                     if (ApplyPermissionList.Count > 0)
                     {
-                        zrtMD.ah.MakeBold("\r\n", rtbSummary);
-                        zrtMD.ah.MakeBold("Permissions:" + "\r\n", rtbSummary);
+                        NtfsSecurityReports.ReportHelpers.MakeBold("\r\n", rtbSummary);
+                        NtfsSecurityReports.ReportHelpers.MakeBold("Permissions:" + "\r\n", rtbSummary);
                         i = 1;
                         foreach (var sPermission_loopVariable in ApplyPermissionList)
                         {
                             sPermission = sPermission_loopVariable;
-                            zrtMD.ah.MakeNormal(Conversions.ToString(i) + "." + Strings.Space(1) + sPermission + "\r\n", rtbSummary);
+                            NtfsSecurityReports.ReportHelpers.MakeNormal(Conversions.ToString(i) + "." + Strings.Space(1) + sPermission + "\r\n", rtbSummary);
                             i = i + 1;
                         }
                     }
 
-                    zrtMD.ah.MakeBold("\r\n", rtbSummary);
-                    zrtMD.ah.MakeBold("Access control type:" + "\r\n", rtbSummary);
+                    NtfsSecurityReports.ReportHelpers.MakeBold("\r\n", rtbSummary);
+                    NtfsSecurityReports.ReportHelpers.MakeBold("Access control type:" + "\r\n", rtbSummary);
                     // Both checked prints "Allow and Deny". If neither is checked, no access-type
                     // line is written under the heading.
                     if (optAllow.Checked && optDeny.Checked)
-                        zrtMD.ah.MakeNormal("Allow and Deny" + "\r\n", rtbSummary);
+                        NtfsSecurityReports.ReportHelpers.MakeNormal("Allow and Deny" + "\r\n", rtbSummary);
                     else if (optAllow.Checked)
-                        zrtMD.ah.MakeNormal("Allow" + "\r\n", rtbSummary);
+                        NtfsSecurityReports.ReportHelpers.MakeNormal("Allow" + "\r\n", rtbSummary);
                     else if (optDeny.Checked)
-                        zrtMD.ah.MakeNormal("Deny" + "\r\n", rtbSummary);
+                        NtfsSecurityReports.ReportHelpers.MakeNormal("Deny" + "\r\n", rtbSummary);
                 }
 
                 else
-                    zrtMD.ah.MakeNormal("All existing permissions" + "\r\n", rtbSummary);
+                    NtfsSecurityReports.ReportHelpers.MakeNormal("All existing permissions" + "\r\n", rtbSummary);
             }
             catch (Exception ex)
             {
@@ -470,7 +470,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
             System.Windows.Forms.ToolTip tip = toolTipProfile;
             IWin32Window ctrl = cboSavedAccountProfiles;
             ComboBox cboProfiles = cboSavedAccountProfiles;
-            zrtMD.ah.ShowTipForUserProfile(tip, ref ctrl, ref cboProfiles);
+            NtfsSecurityReports.ReportHelpers.ShowTipForUserProfile(tip, ref ctrl, ref cboProfiles);
             cboSavedAccountProfiles = cboProfiles;
             cboSavedAccountProfiles = (ComboBox)ctrl;
         }
@@ -489,7 +489,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
             System.Windows.Forms.ToolTip tip = toolTipProfile;
             IWin32Window ctrl = cboSavedUserProfiiles;
             ComboBox cboProfiles = cboSavedUserProfiiles;
-            zrtMD.ah.ShowTipForUserProfile(tip, ref ctrl, ref cboProfiles);
+            NtfsSecurityReports.ReportHelpers.ShowTipForUserProfile(tip, ref ctrl, ref cboProfiles);
             cboSavedUserProfiiles = cboProfiles;
             cboSavedUserProfiiles = (ComboBox)ctrl;
         }
@@ -501,7 +501,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         protected override void OnLoad(EventArgs e)
         {
             ComboBox comboBoxTextBox = cboSavedUserProfiiles;
-            zrtMD.ah.LoadSavedShareProfiles(ref comboBoxTextBox);
+            NtfsSecurityReports.ReportHelpers.LoadSavedShareProfiles(ref comboBoxTextBox);
             cboSavedUserProfiiles = comboBoxTextBox;
             base.OnLoad(e);
         }
@@ -515,7 +515,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                 // ResetSelectedItems still runs in both of those cases.
                 if (cboSavedUserProfiiles.Items.Count > 0 && !string.Equals(cboSavedUserProfiiles.Text.ToString(), "--Select a Profile--", StringComparison.Ordinal) && !string.Equals(cboSavedUserProfiiles.Text.ToString(), "", StringComparison.Ordinal))
                 {
-                    zrtMD.ah.GetSavedShareFolders(cboSavedUserProfiiles.Text, ref shareDomainList);
+                    NtfsSecurityReports.ReportHelpers.GetSavedShareFolders(cboSavedUserProfiiles.Text, ref shareDomainList);
 
                     ProfileShares = shareDomainList;
 
@@ -567,7 +567,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                             LsPath = Strings.Mid(LsPath, 1, Strings.Len(LsPath) - 1);
                         }
 
-                        if (!zrtMD.ah.IsValidUNCPath(ref LsPath))
+                        if (!NtfsSecurityReports.ReportHelpers.IsValidUNCPath(ref LsPath))
                         {
                             Interaction.MsgBox("The shared folder/file UNC path is incorrect.", MsgBoxStyle.Exclamation, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap);
                             cboSavedUserProfiiles.Text = "--Select a Profile--";
@@ -577,21 +577,21 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                         ListView objFolderListView = lvwFolders;
                         // ListItemPresent takes the list by ref, so the result is written back to
                         // lvwFolders. Duplicate paths are skipped without a message.
-                        bool blnItemPresent = zrtMD.ah.ListItemPresent(ref objFolderListView, ref LsPath);
+                        bool blnItemPresent = NtfsSecurityReports.ReportHelpers.ListItemPresent(ref objFolderListView, ref LsPath);
                         lvwFolders = objFolderListView;
                         if (blnItemPresent)
                         {
                         }
                         else
                         {
-                            if (!NTFSSecurityManagementSuiteCommon.mGlob.GB_FullVersion && zrtMD.ah.GetComputerNameFromUncPath(LsPath, ref LscomputerName))
+                            if (!NTFSSecurityManagementSuiteCommon.mGlob.GB_FullVersion && NtfsSecurityReports.ReportHelpers.GetComputerNameFromUncPath(LsPath, ref LscomputerName))
                             {
                                 // A failed lookup returns false, and objErr may then carry the
                                 // error details. An empty domain after a successful lookup is also
                                 // treated as a failure.
-                                if (zrtMD.ah.GetComputerDomainName(LscomputerName, null, null, true, this.Handle.ToInt32(), ref LsDomain, ref LsDomainController, ref objErr))
+                                if (NtfsSecurityReports.ReportHelpers.GetComputerDomainName(LscomputerName, null, null, true, this.Handle.ToInt32(), ref LsDomain, ref LsDomainController, ref objErr))
                                 {
-                                    if (zrtMD.ah.ISEmpty(LsDomain))
+                                    if (NtfsSecurityReports.ReportHelpers.ISEmpty(LsDomain))
                                     {
                                         Interaction.MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap);
                                         cboSavedUserProfiiles.Text = "--Select a Profile--";
@@ -618,11 +618,11 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 
                             // This lookup runs for every build. The block above runs only when
                             // GB_FullVersion is false.
-                            if (zrtMD.ah.GetComputerNameFromUncPath(LsPath, ref LscomputerName))
+                            if (NtfsSecurityReports.ReportHelpers.GetComputerNameFromUncPath(LsPath, ref LscomputerName))
                             {
-                                if (zrtMD.ah.GetComputerDomainName(LscomputerName, null, null, true, this.Handle.ToInt32(), ref LsDomain, ref LsDomainController, ref objErr))
+                                if (NtfsSecurityReports.ReportHelpers.GetComputerDomainName(LscomputerName, null, null, true, this.Handle.ToInt32(), ref LsDomain, ref LsDomainController, ref objErr))
                                 {
-                                    if (zrtMD.ah.ISEmpty(LsDomain))
+                                    if (NtfsSecurityReports.ReportHelpers.ISEmpty(LsDomain))
                                     {
                                         Interaction.MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap);
                                         cboSavedUserProfiiles.Text = "--Select a Profile--";
