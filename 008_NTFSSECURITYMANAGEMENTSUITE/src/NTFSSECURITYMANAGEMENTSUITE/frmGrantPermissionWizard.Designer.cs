@@ -17,22 +17,22 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         {
             get
             {
-                return ejx;
+                return _btnIncludeDescendantsInfo;
             }
 
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
                 EventHandler value2 = btnIncludeDescendantsInfo_Click;
-                if (ejx != null)
+                if (_btnIncludeDescendantsInfo != null)
                 {
-                    ejx.Click -= value2;
+                    _btnIncludeDescendantsInfo.Click -= value2;
                 }
 
-                ejx = value;
-                if (ejx != null)
+                _btnIncludeDescendantsInfo = value;
+                if (_btnIncludeDescendantsInfo != null)
                 {
-                    ejx.Click += value2;
+                    _btnIncludeDescendantsInfo.Click += value2;
                 }
             }
         }
@@ -41,22 +41,22 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         {
             get
             {
-                return Meht;
+                return _ChkIncludeDescendants;
             }
 
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
                 EventHandler value2 = ChkIncludeDescendants_CheckedChanged;
-                if (Meht != null)
+                if (_ChkIncludeDescendants != null)
                 {
-                    Meht.CheckedChanged -= value2;
+                    _ChkIncludeDescendants.CheckedChanged -= value2;
                 }
 
-                Meht = value;
-                if (Meht != null)
+                _ChkIncludeDescendants = value;
+                if (_ChkIncludeDescendants != null)
                 {
-                    Meht.CheckedChanged += value2;
+                    _ChkIncludeDescendants.CheckedChanged += value2;
                 }
             }
         }
@@ -65,7 +65,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         {
             get
             {
-                return Q15hZ;
+                return _objStatusUpdater;
             }
 
             [MethodImpl(MethodImplOptions.Synchronized)]
@@ -73,17 +73,17 @@ namespace NTFSSECURITYMANAGEMENTSUITE
             {
                 ProcessStatusDialog.ProcessStartEventHandler value2 = objStatusUpdater_ProcessStart;
                 ProcessStatusDialog.ProcessCancelEventHandler value3 = objStatusUpdater_ProcessCancel;
-                if (Q15hZ is not null)
+                if (_objStatusUpdater is not null)
                 {
-                    Q15hZ.ProcessStart -= value2;
-                    Q15hZ.ProcessCancel -= value3;
+                    _objStatusUpdater.ProcessStart -= value2;
+                    _objStatusUpdater.ProcessCancel -= value3;
                 }
 
-                Q15hZ = value;
-                if (Q15hZ is not null)
+                _objStatusUpdater = value;
+                if (_objStatusUpdater is not null)
                 {
-                    Q15hZ.ProcessStart += value2;
-                    Q15hZ.ProcessCancel += value3;
+                    _objStatusUpdater.ProcessStart += value2;
+                    _objStatusUpdater.ProcessCancel += value3;
                 }
             }
         }
@@ -92,13 +92,13 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         {
             get
             {
-                return lUMdeZ;
+                return _mobjProcessingDialog;
             }
 
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                lUMdeZ = value;
+                _mobjProcessingDialog = value;
             }
         }
 
@@ -106,12 +106,12 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         {
             get
             {
-                return o37OV;
+                return _DCOption;
             }
 
             set
             {
-                o37OV = value;
+                _DCOption = value;
             }
         }
 
@@ -184,12 +184,12 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         {
             get
             {
-                return mjFBlZ;
+                return _SelectedUserEnumMode;
             }
 
             set
             {
-                mjFBlZ = value;
+                _SelectedUserEnumMode = value;
             }
         }
 
@@ -210,12 +210,12 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         {
             get
             {
-                return ruazC;
+                return _IsLocalGroup;
             }
 
             set
             {
-                ruazC = value;
+                _IsLocalGroup = value;
             }
         }
 
@@ -223,12 +223,12 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         {
             get
             {
-                return DEMVv;
+                return _IsGlobalGroup;
             }
 
             set
             {
-                DEMVv = value;
+                _IsGlobalGroup = value;
             }
         }
 
@@ -288,12 +288,12 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         {
             get
             {
-                return s85Y1Z;
+                return _SearchReportName;
             }
 
             set
             {
-                s85Y1Z = value;
+                _SearchReportName = value;
             }
         }
 
@@ -301,12 +301,12 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         {
             get
             {
-                return q1qhK;
+                return _IsSearchLoaded;
             }
 
             set
             {
-                q1qhK = value;
+                _IsSearchLoaded = value;
             }
         }
 

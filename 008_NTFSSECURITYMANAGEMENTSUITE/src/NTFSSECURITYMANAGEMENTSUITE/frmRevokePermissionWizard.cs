@@ -36,26 +36,26 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 
         public bool ApplyafterNlevel
         {
-            get { return P2MwOZ; }
-            set { P2MwOZ = value; }
+            get { return _ApplyafterNlevel; }
+            set { _ApplyafterNlevel = value; }
         }
 
         public bool ApplyLeafNodes
         {
-            get { return WDSsoZ; }
-            set { WDSsoZ = value; }
+            get { return _ApplyLeafNodes; }
+            set { _ApplyLeafNodes = value; }
         }
         
         public int RevokeMode
         {
-            get { return jwD1eZ; }
-            set { jwD1eZ = value; }
+            get { return _RevokeMode; }
+            set { _RevokeMode = value; }
         }
 
         public int DCOption
         {
-            get { return o37OV; }
-            set { o37OV = value; }
+            get { return _DCOption; }
+            set { _DCOption = value; }
         }
 
         public Dictionary<string, string> SelectedDC
@@ -77,8 +77,8 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 
         public Dictionary<int, string> SelectedUserEnumMode
         {
-            get { return mjFBlZ; }
-            set { mjFBlZ = value; }
+            get { return _SelectedUserEnumMode; }
+            set { _SelectedUserEnumMode = value; }
         }
 
         public bool IsUser
@@ -89,14 +89,14 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 
         public bool IsLocalGroup
         {
-            get { return ruazC; }
-            set { ruazC = value; }
+            get { return _IsLocalGroup; }
+            set { _IsLocalGroup = value; }
         }
 
         public bool IsGlobalGroup
         {
-            get { return DEMVv; }
-            set { DEMVv = value; }
+            get { return _IsGlobalGroup; }
+            set { _IsGlobalGroup = value; }
         }
 
         public List<string> ApplyPermissionList
@@ -125,14 +125,14 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 
         public string SearchReportName
         {
-            get { return s85Y1Z; }
-            set { s85Y1Z = value; }
+            get { return _SearchReportName; }
+            set { _SearchReportName = value; }
         }
 
         public bool IsSearchLoaded
         {
-            get { return q1qhK; }
-            set { q1qhK = value; }
+            get { return _IsSearchLoaded; }
+            set { _IsSearchLoaded = value; }
         }
 
         public string TempReportName
