@@ -262,12 +262,12 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         {
             get
             {
-                return kNPQXZ;
+                return _CommonPermissions;
             }
 
             set
             {
-                kNPQXZ = value;
+                _CommonPermissions = value;
             }
         }
 

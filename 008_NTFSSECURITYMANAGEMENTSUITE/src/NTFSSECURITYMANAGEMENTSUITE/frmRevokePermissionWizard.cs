@@ -113,8 +113,8 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 
         public List<string> CommonPermissions
         {
-            get { return kNPQXZ; }
-            set { kNPQXZ = value; }
+            get { return _CommonPermissions; }
+            set { _CommonPermissions = value; }
         }
 
         public List<string> AdvancedPermissions
@@ -174,14 +174,14 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 
         public List<string> SearchStartStringlist
         {
-            get { return NKTM6Z; }
-            set { NKTM6Z = value; }
+            get { return _SearchStartStringlist; }
+            set { _SearchStartStringlist = value; }
         }
 
         public List<string> SearchEndStringlist
         {
-            get { return P9cdAZ; }
-            set { P9cdAZ = value; }
+            get { return _SearchEndStringlist; }
+            set { _SearchEndStringlist = value; }
         }
         #endregion
 
