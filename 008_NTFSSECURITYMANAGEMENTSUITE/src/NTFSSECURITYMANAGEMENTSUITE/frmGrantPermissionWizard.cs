@@ -235,10 +235,10 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					pnlFolders.Visible = true;
 					pnlFolders.BringToFront();
 					pnlAccountsSelection.Visible = false;
-					hkJDlZ.Visible = false;
+					pnlPermissions.Visible = false;
 					hgv.Visible = false;
 					hgi.Visible = false;
-					NDFZTZ.Visible = false;
+					pnlSummary.Visible = false;
 					if (ReportItem > 200 & ReportItem < 300)
 					{
 						// Reduces to report numbers from 221 to 299.
@@ -259,23 +259,23 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				{
 					pnlAccountsSelection.Visible = true;
 					pnlFolders.Visible = false;
-					hkJDlZ.Visible = false;
+					pnlPermissions.Visible = false;
 					hgv.Visible = false;
 					hgi.Visible = false;
-					NDFZTZ.Visible = false;
+					pnlSummary.Visible = false;
 					pnlAccountsSelection.BringToFront();
 
 
 				}
 				else if (ekc == 3)
 				{
-					hkJDlZ.Visible = true;
+					pnlPermissions.Visible = true;
 					pnlFolders.Visible = false;
 					pnlAccountsSelection.Visible = false;
 					hgv.Visible = false;
 					hgi.Visible = false;
-					NDFZTZ.Visible = false;
-					hkJDlZ.BringToFront();
+					pnlSummary.Visible = false;
+					pnlPermissions.BringToFront();
 					hhq.ExpandAll();
 					// Selecting Nodes[0] requires the permission tree to have at least one node.
 					hhq.SelectedNode = hhq.Nodes[0];
@@ -284,9 +284,9 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				{
 					pnlFolders.Visible = false;
 					pnlAccountsSelection.Visible = false;
-					hkJDlZ.Visible = false;
+					pnlPermissions.Visible = false;
 					hgi.Visible = false;
-					NDFZTZ.Visible = false;
+					pnlSummary.Visible = false;
 					hgv.Visible = true;
 					hgv.BringToFront();
 				}
@@ -295,9 +295,9 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					hgi.Visible = true;
 					pnlFolders.Visible = false;
 					pnlAccountsSelection.Visible = false;
-					hkJDlZ.Visible = false;
+					pnlPermissions.Visible = false;
 					hgv.Visible = false;
-					NDFZTZ.Visible = false;
+					pnlSummary.Visible = false;
 					hgi.BringToFront();
 				}
 				else if (ekc == 6)
@@ -306,13 +306,13 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					// the current selection.
 					CollectSelectedPermissions();
 					LoadSummary();
-					NDFZTZ.Visible = true;
+					pnlSummary.Visible = true;
 					pnlFolders.Visible = false;
 					pnlAccountsSelection.Visible = false;
-					hkJDlZ.Visible = false;
+					pnlPermissions.Visible = false;
 					hgv.Visible = false;
 					hgi.Visible = false;
-					NDFZTZ.BringToFront();
+					pnlSummary.BringToFront();
 				}
 
 				if (ekc == ekb)
@@ -330,7 +330,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 		}
 
 		/// <summary>
-		/// Rebuilds the rich-text summary in prQprZ from the wizard's current selections. prQprZ is
+		/// Rebuilds the rich-text summary in rtbSummary from the wizard's current selections. rtbSummary is
 		/// cleared first so repeated visits do not append.
 		/// </summary>
 		void LoadSummary()
@@ -342,9 +342,9 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 			try
 			{
 				i = 0;
-				prQprZ.Clear();
-				NtfsSecurityReports.ReportHelpers.MakeBold(Environment.NewLine, prQprZ);
-				NtfsSecurityReports.ReportHelpers.MakeBold("Shared folder(s)/file(s):" + Environment.NewLine, prQprZ);
+				rtbSummary.Clear();
+				NtfsSecurityReports.ReportHelpers.MakeBold(Environment.NewLine, rtbSummary);
+				NtfsSecurityReports.ReportHelpers.MakeBold("Shared folder(s)/file(s):" + Environment.NewLine, rtbSummary);
 				// With more than one folder, entries are numbered "1. ", "2. ", and so on. A
 				// single folder is only indented by one space. This else branch reads Items[0], so
 				// it needs at least one folder; with none it throws and the handler logs it.
@@ -355,29 +355,29 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					for (ekk = 0; ekk <= lvwFolders.Items.Count - 1; ekk++)
 					{
 						Str_Value = lvwFolders.Items[ekk].Text;
-						NtfsSecurityReports.ReportHelpers.MakeNormal(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(ekk + 1) + "." + Microsoft.VisualBasic.Strings.Space(1) + Str_Value + Environment.NewLine, prQprZ);
+						NtfsSecurityReports.ReportHelpers.MakeNormal(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(ekk + 1) + "." + Microsoft.VisualBasic.Strings.Space(1) + Str_Value + Environment.NewLine, rtbSummary);
 
 					}
 				}
 				else
 				{
 					Str_Value = lvwFolders.Items[0].Text;
-					NtfsSecurityReports.ReportHelpers.MakeNormal(Microsoft.VisualBasic.Strings.Space(1) + Str_Value + Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeNormal(Microsoft.VisualBasic.Strings.Space(1) + Str_Value + Environment.NewLine, rtbSummary);
 				}
-				NtfsSecurityReports.ReportHelpers.MakeBold(Environment.NewLine, prQprZ);
-				NtfsSecurityReports.ReportHelpers.MakeBold("Accounts:" + Environment.NewLine, prQprZ);
+				NtfsSecurityReports.ReportHelpers.MakeBold(Environment.NewLine, rtbSummary);
+				NtfsSecurityReports.ReportHelpers.MakeBold("Accounts:" + Environment.NewLine, rtbSummary);
 				i = 1;
 				foreach (ListViewItem item in lvwSelectedAccounts.Items)
 				{
 					objitem = item;
 					ekl = objitem.Text.Trim();
-					NtfsSecurityReports.ReportHelpers.MakeNormal(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(i) + "." + Microsoft.VisualBasic.Strings.Space(1) + ekl + Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeNormal(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(i) + "." + Microsoft.VisualBasic.Strings.Space(1) + ekl + Environment.NewLine, rtbSummary);
 					i++;
 				}
 				if (ApplyPermissionList.Count > 0)
 				{
-					NtfsSecurityReports.ReportHelpers.MakeBold(Environment.NewLine, prQprZ);
-					NtfsSecurityReports.ReportHelpers.MakeBold("Permissions:" + Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeBold(Environment.NewLine, rtbSummary);
+					NtfsSecurityReports.ReportHelpers.MakeBold("Permissions:" + Environment.NewLine, rtbSummary);
 					i = 1;
 					foreach (string item in ApplyPermissionList)
 					{
@@ -385,73 +385,73 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 						// more than one.
 						if (ApplyPermissionList.Count > 1)
 						{
-							NtfsSecurityReports.ReportHelpers.MakeNormal(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(i) + "." + Microsoft.VisualBasic.Strings.Space(1) + item + Environment.NewLine, prQprZ);
+							NtfsSecurityReports.ReportHelpers.MakeNormal(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(i) + "." + Microsoft.VisualBasic.Strings.Space(1) + item + Environment.NewLine, rtbSummary);
 							i++;
 						}
 						else
 						{
-							NtfsSecurityReports.ReportHelpers.MakeNormal(Microsoft.VisualBasic.Strings.Space(1) + item + Environment.NewLine, prQprZ);
+							NtfsSecurityReports.ReportHelpers.MakeNormal(Microsoft.VisualBasic.Strings.Space(1) + item + Environment.NewLine, rtbSummary);
 						}
 					}
 				}
 
-				NtfsSecurityReports.ReportHelpers.MakeBold(Environment.NewLine, prQprZ);
-				NtfsSecurityReports.ReportHelpers.MakeBold("Access Control Type:" + Environment.NewLine, prQprZ);
+				NtfsSecurityReports.ReportHelpers.MakeBold(Environment.NewLine, rtbSummary);
+				NtfsSecurityReports.ReportHelpers.MakeBold("Access Control Type:" + Environment.NewLine, rtbSummary);
 				// If neither option is checked, the header is written with no value under it.
 				if (hhe.Checked)
 				{
-					NtfsSecurityReports.ReportHelpers.MakeNormal("Allow" + Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeNormal("Allow" + Environment.NewLine, rtbSummary);
 				}
 				else if (hhd.Checked)
 				{
-					NtfsSecurityReports.ReportHelpers.MakeNormal("Deny" + Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeNormal("Deny" + Environment.NewLine, rtbSummary);
 				}
-				NtfsSecurityReports.ReportHelpers.MakeBold(Environment.NewLine, prQprZ);
-				NtfsSecurityReports.ReportHelpers.MakeBold("Apply to:" + Environment.NewLine, prQprZ);
-                NtfsSecurityReports.ReportHelpers.MakeNormal(Microsoft.VisualBasic.Strings.Space(1) + hgy.Text.ToString() + Environment.NewLine, prQprZ);
+				NtfsSecurityReports.ReportHelpers.MakeBold(Environment.NewLine, rtbSummary);
+				NtfsSecurityReports.ReportHelpers.MakeBold("Apply to:" + Environment.NewLine, rtbSummary);
+                NtfsSecurityReports.ReportHelpers.MakeNormal(Microsoft.VisualBasic.Strings.Space(1) + hgy.Text.ToString() + Environment.NewLine, rtbSummary);
                 if (hgx.CheckState == CheckState.Checked)
 				{
-					NtfsSecurityReports.ReportHelpers.MakeNormal(Microsoft.VisualBasic.Strings.Space(1) + "(Apply these Permission to this objects and /or containers within this container only.)" + Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeNormal(Microsoft.VisualBasic.Strings.Space(1) + "(Apply these Permission to this objects and /or containers within this container only.)" + Environment.NewLine, rtbSummary);
 				}
-				NtfsSecurityReports.ReportHelpers.MakeBold(Environment.NewLine, prQprZ);
-				NtfsSecurityReports.ReportHelpers.MakeBold("Assignment Rule:" + Environment.NewLine, prQprZ);
+				NtfsSecurityReports.ReportHelpers.MakeBold(Environment.NewLine, rtbSummary);
+				NtfsSecurityReports.ReportHelpers.MakeBold("Assignment Rule:" + Environment.NewLine, rtbSummary);
 
 				if (BIrWZZ.Checked)
 				{
-					NtfsSecurityReports.ReportHelpers.MakeNormal("1." + Microsoft.VisualBasic.Strings.Space(1) + "Remove all existing Accounts and Replace with the selected Accounts and Permissions." + Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeNormal("1." + Microsoft.VisualBasic.Strings.Space(1) + "Remove all existing Accounts and Replace with the selected Accounts and Permissions." + Environment.NewLine, rtbSummary);
 				}
 				else if (ZsnyvZ.Checked)
 				{
-					NtfsSecurityReports.ReportHelpers.MakeNormal("1." + Microsoft.VisualBasic.Strings.Space(1) + "Replace the Account's existing Permissions with the new permissions, If the selected Account already exist in the permissions list" + Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeNormal("1." + Microsoft.VisualBasic.Strings.Space(1) + "Replace the Account's existing Permissions with the new permissions, If the selected Account already exist in the permissions list" + Environment.NewLine, rtbSummary);
 				}
 				else if (UxodsZ.Checked)
 				{
-					NtfsSecurityReports.ReportHelpers.MakeNormal("1." + Microsoft.VisualBasic.Strings.Space(1) + "Add the new Permissions to the Account's existing permissions, If the selected Account already exist in the permissions list" + Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeNormal("1." + Microsoft.VisualBasic.Strings.Space(1) + "Add the new Permissions to the Account's existing permissions, If the selected Account already exist in the permissions list" + Environment.NewLine, rtbSummary);
 				}
 
 				if (hgw.CheckState == CheckState.Checked)
 				{
-					NtfsSecurityReports.ReportHelpers.MakeNormal("2." + Microsoft.VisualBasic.Strings.Space(1) + "Replace all the child object existing permissions with the inheritable permissions from this object " + Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeNormal("2." + Microsoft.VisualBasic.Strings.Space(1) + "Replace all the child object existing permissions with the inheritable permissions from this object " + Environment.NewLine, rtbSummary);
 				}
 				if (hhs.Checked)
 				{
-					NtfsSecurityReports.ReportHelpers.MakeNormal("2." + Microsoft.VisualBasic.Strings.Space(1) + "Also apply the above to subfolders and files that do not have inheritance set (non-inherited folders and files)" + Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeNormal("2." + Microsoft.VisualBasic.Strings.Space(1) + "Also apply the above to subfolders and files that do not have inheritance set (non-inherited folders and files)" + Environment.NewLine, rtbSummary);
 				}
 				if (hho.CheckState == CheckState.Checked)
 				{
-					NtfsSecurityReports.ReportHelpers.MakeBold(Environment.NewLine, prQprZ);
-					NtfsSecurityReports.ReportHelpers.MakeBold("Inheritance Rule:" + Environment.NewLine, prQprZ);
+					NtfsSecurityReports.ReportHelpers.MakeBold(Environment.NewLine, rtbSummary);
+					NtfsSecurityReports.ReportHelpers.MakeBold("Inheritance Rule:" + Environment.NewLine, rtbSummary);
 					if (hhb.Checked)
 					{
-						NtfsSecurityReports.ReportHelpers.MakeNormal("Allow Inherited permissions from the current object's parent" + Environment.NewLine, prQprZ);
+						NtfsSecurityReports.ReportHelpers.MakeNormal("Allow Inherited permissions from the current object's parent" + Environment.NewLine, rtbSummary);
 					}
 					else if (EF2Sk.Checked)
 					{
-						NtfsSecurityReports.ReportHelpers.MakeNormal("Copy Inherited permissions from the current object's parent" + Environment.NewLine, prQprZ);
+						NtfsSecurityReports.ReportHelpers.MakeNormal("Copy Inherited permissions from the current object's parent" + Environment.NewLine, rtbSummary);
 					}
 					else if (vVh9m.Checked)
 					{
-						NtfsSecurityReports.ReportHelpers.MakeNormal("Remove Inherited permissions from the current object's parent" + Environment.NewLine, prQprZ);
+						NtfsSecurityReports.ReportHelpers.MakeNormal("Remove Inherited permissions from the current object's parent" + Environment.NewLine, rtbSummary);
 					}
 				}
 			}

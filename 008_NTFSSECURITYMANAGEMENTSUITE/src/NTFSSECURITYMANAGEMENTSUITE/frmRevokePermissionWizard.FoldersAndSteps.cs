@@ -274,24 +274,24 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				if (fxq == 1) // the first frame
 				{
 					cmdOK.Enabled = false;
-					x6vJL.Visible = true;
+					pnlRevokeOptions.Visible = true;
 					pnlFolders.Visible = false;
-					EVTQz.Visible = false;
-					hkJDlZ.Visible = false;
+					pnlAccountsSelection.Visible = false;
+					pnlPermissions.Visible = false;
 					hpy.Visible = false;
-					NDFZTZ.Visible = false;
-					x6vJL.BringToFront();
+					pnlSummary.Visible = false;
+					pnlRevokeOptions.BringToFront();
 					ZXfcp.Visible = false;
 					LR5v1.Visible = false;
 				}
 				else if (fxq == 2)
 				{
 					pnlFolders.Visible = true;
-					x6vJL.Visible = false;
-					EVTQz.Visible = false;
-					hkJDlZ.Visible = false;
+					pnlRevokeOptions.Visible = false;
+					pnlAccountsSelection.Visible = false;
+					pnlPermissions.Visible = false;
 					hpy.Visible = false;
-					NDFZTZ.Visible = false;
+					pnlSummary.Visible = false;
 					pnlFolders.BringToFront();
 					ZXfcp.Visible = false;
 					LR5v1.Visible = false;
@@ -300,13 +300,13 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				{
 					if (RevokeMode == 1)
 					{
-						EVTQz.Visible = true;
-						x6vJL.Visible = false;
+						pnlAccountsSelection.Visible = true;
+						pnlRevokeOptions.Visible = false;
 						pnlFolders.Visible = false;
-						hkJDlZ.Visible = false;
+						pnlPermissions.Visible = false;
 						hpy.Visible = false;
-						NDFZTZ.Visible = false;
-						EVTQz.BringToFront();
+						pnlSummary.Visible = false;
+						pnlAccountsSelection.BringToFront();
 						
 						ZXfcp.Visible = false;
 						LR5v1.Visible = false;
@@ -320,13 +320,13 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 							
 							CollectSelectedPermissions();
 							gcv();
-							NDFZTZ.Visible = true;
-							x6vJL.Visible = false;
+							pnlSummary.Visible = true;
+							pnlRevokeOptions.Visible = false;
 							pnlFolders.Visible = false;
-							EVTQz.Visible = false;
-							hkJDlZ.Visible = false;
+							pnlAccountsSelection.Visible = false;
+							pnlPermissions.Visible = false;
 							hpy.Visible = false;
-							NDFZTZ.BringToFront();
+							pnlSummary.BringToFront();
 							
 							ZXfcp.Visible = true;
 							LR5v1.Visible = true;
@@ -339,13 +339,13 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				{
 					if (RevokeMode == 1)
 					{
-						hkJDlZ.Visible = true;
-						x6vJL.Visible = false;
+						pnlPermissions.Visible = true;
+						pnlRevokeOptions.Visible = false;
 						pnlFolders.Visible = false;
-						EVTQz.Visible = false;
+						pnlAccountsSelection.Visible = false;
 						hpy.Visible = false;
-						NDFZTZ.Visible = false;
-						hkJDlZ.BringToFront();
+						pnlSummary.Visible = false;
+						pnlPermissions.BringToFront();
 						
 						hqs.ExpandAll();
 						// Selecting the first node requires the tree to have at least one node. An
@@ -362,11 +362,11 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 							ZXfcp.Visible = false;
 							LR5v1.Visible = false;
 							hpy.Visible = true;
-							x6vJL.Visible = false;
+							pnlRevokeOptions.Visible = false;
 							pnlFolders.Visible = false;
-							EVTQz.Visible = false;
-							hkJDlZ.Visible = false;
-							NDFZTZ.Visible = false;
+							pnlAccountsSelection.Visible = false;
+							pnlPermissions.Visible = false;
+							pnlSummary.Visible = false;
 							hpy.BringToFront();
 							// In RevokeMode 0 this page is treated as the last one, so the Finish
 							// and Close captions are applied below.
@@ -386,13 +386,13 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 						
 						ZXfcp.Visible = true;
 						LR5v1.Visible = true;
-						NDFZTZ.Visible = true;
-						x6vJL.Visible = false;
+						pnlSummary.Visible = true;
+						pnlRevokeOptions.Visible = false;
 						pnlFolders.Visible = false;
-						EVTQz.Visible = false;
-						hkJDlZ.Visible = false;
+						pnlAccountsSelection.Visible = false;
+						pnlPermissions.Visible = false;
 						hpy.Visible = false;
-						NDFZTZ.BringToFront();
+						pnlSummary.BringToFront();
 					}
 					
 				}
