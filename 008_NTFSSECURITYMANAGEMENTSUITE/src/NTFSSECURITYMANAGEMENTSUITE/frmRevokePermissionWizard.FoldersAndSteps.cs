@@ -191,9 +191,9 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 						ZXfcp.Visible = false;
 						LR5v1.Visible = false;
 						
-						// The folder list goes through gcu only when RevokeMode is 0 or RIbiT is
+						// The folder list goes through gcu only when RevokeMode is 0 or radAllAccounts is
 						// checked, and always before SaveSearch.
-						if (RevokeMode == 0 | RIbiT.Checked)
+						if (RevokeMode == 0 | radAllAccounts.Checked)
 						{
 							System.Windows.Forms.ListView objFolderList;
 							frmRevokePermissionWizard objForm = this;
@@ -235,7 +235,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 							ZXfcp.Visible = false;
 							LR5v1.Visible = false;
 							cmdCancel.Enabled = false;
-							if (RevokeMode == 0 | RIbiT.Checked)
+							if (RevokeMode == 0 | radAllAccounts.Checked)
 							{
 								System.Windows.Forms.ListView objFolderList;
 								frmRevokePermissionWizard objForm = this;
@@ -495,16 +495,16 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				}
 				else
 				{
-					Permissions.Add(E2IR2Z.Text.Replace("&", ""));
+					Permissions.Add(rdbSpecific.Text.Replace("&", ""));
 				}
 				
 				// The account-kind and permission-entry lines are added only when removal from
 				// selected accounts is chosen.
-				if(E2IR2Z.Checked)
+				if(rdbSpecific.Checked)
 				{
-					if (RIbiT.Checked) // for all accounts
+					if (radAllAccounts.Checked) // for all accounts
 					{
-						Permissions.Add(RIbiT.Text.Replace("&", ""));
+						Permissions.Add(radAllAccounts.Text.Replace("&", ""));
 					}
 					else if(hra.Checked)
 					{
@@ -512,16 +512,16 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					}
 					else
 					{
-						Permissions.Add(Fc9A3Z.Text.Replace("&", ""));
+						Permissions.Add(radselectedAccounts.Text.Replace("&", ""));
 					}
 					
-					if (HTOZYZ.Checked) // for all Permissions
+					if (chkAllPermission.Checked) // for all Permissions
 					{
-						Permissions.Add(HTOZYZ.Text.Replace("&", ""));
+						Permissions.Add(chkAllPermission.Text.Replace("&", ""));
 					}
 					else
 					{
-						Permissions.Add(d89bu.Text.Replace("&", ""));
+						Permissions.Add(chkAppyDACL.Text.Replace("&", ""));
 					}
 				}
 				
@@ -551,11 +551,11 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				// Each IIf turns a check state into a plain bool. ExactMatch, ApplySubDirs and
 				// ApplySubFiles read CheckState, so an Indeterminate box counts as false.
 				fyr.RemoveAllAccount = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(hql.Checked, true, false));
-				fyr.RemoveSelectedAccount = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(E2IR2Z.Checked, true, false));
-				fyr.RemoveoptionAllAccount = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(RIbiT.Checked, true, false));
-				fyr.RemoveoptionselectedAccount = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(Fc9A3Z.Checked, true, false));
-				fyr.RemoveallPermissionsEntry = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(HTOZYZ.Checked, true, false));
-				fyr.RemoveselectedPermissionsEntry = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(d89bu.Checked, true, false));
+				fyr.RemoveSelectedAccount = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(rdbSpecific.Checked, true, false));
+				fyr.RemoveoptionAllAccount = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(radAllAccounts.Checked, true, false));
+				fyr.RemoveoptionselectedAccount = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(radselectedAccounts.Checked, true, false));
+				fyr.RemoveallPermissionsEntry = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(chkAllPermission.Checked, true, false));
+				fyr.RemoveselectedPermissionsEntry = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(chkAppyDACL.Checked, true, false));
 				
 				fyr.ExactMatch = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(hqn.CheckState == System.Windows.Forms.CheckState.Checked, true, false));
 				fyr.ApplySubDirs = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(hqw.CheckState == System.Windows.Forms.CheckState.Checked, true, false));
@@ -565,7 +565,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				
 				// SelectedAccounts is assigned only in selected-account mode. In the other mode
 				// fyr keeps whatever list it already held.
-				if (E2IR2Z.Checked)
+				if (rdbSpecific.Checked)
 				{
 					fyr.SelectedAccounts = TrusteeList;
 				}
