@@ -416,15 +416,15 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				NtfsSecurityReports.ReportHelpers.MakeBold(Environment.NewLine, rtbSummary);
 				NtfsSecurityReports.ReportHelpers.MakeBold("Assignment Rule:" + Environment.NewLine, rtbSummary);
 
-				if (BIrWZZ.Checked)
+				if (chkRemoveAndReplace.Checked)
 				{
 					NtfsSecurityReports.ReportHelpers.MakeNormal("1." + Microsoft.VisualBasic.Strings.Space(1) + "Remove all existing Accounts and Replace with the selected Accounts and Permissions." + Environment.NewLine, rtbSummary);
 				}
-				else if (ZsnyvZ.Checked)
+				else if (chkReplacePermissions.Checked)
 				{
 					NtfsSecurityReports.ReportHelpers.MakeNormal("1." + Microsoft.VisualBasic.Strings.Space(1) + "Replace the Account's existing Permissions with the new permissions, If the selected Account already exist in the permissions list" + Environment.NewLine, rtbSummary);
 				}
-				else if (UxodsZ.Checked)
+				else if (chkDefaultRule.Checked)
 				{
 					NtfsSecurityReports.ReportHelpers.MakeNormal("1." + Microsoft.VisualBasic.Strings.Space(1) + "Add the new Permissions to the Account's existing permissions, If the selected Account already exist in the permissions list" + Environment.NewLine, rtbSummary);
 				}
@@ -445,11 +445,11 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					{
 						NtfsSecurityReports.ReportHelpers.MakeNormal("Allow Inherited permissions from the current object's parent" + Environment.NewLine, rtbSummary);
 					}
-					else if (EF2Sk.Checked)
+					else if (addandcopytoselectedObj.Checked)
 					{
 						NtfsSecurityReports.ReportHelpers.MakeNormal("Copy Inherited permissions from the current object's parent" + Environment.NewLine, rtbSummary);
 					}
-					else if (vVh9m.Checked)
+					else if (addandremoveallothersObj.Checked)
 					{
 						NtfsSecurityReports.ReportHelpers.MakeNormal("Remove Inherited permissions from the current object's parent" + Environment.NewLine, rtbSummary);
 					}
