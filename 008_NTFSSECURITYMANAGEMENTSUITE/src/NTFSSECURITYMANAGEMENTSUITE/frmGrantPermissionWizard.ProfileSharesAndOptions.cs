@@ -131,9 +131,9 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                                 }
                             }
 
-                            if (JdJUEZ == null)
+                            if (ListSourceServerNames == null)
                             {
-                                JdJUEZ = new Collection();
+                                ListSourceServerNames = new Collection();
                             }
 
                             if (!Directory.Exists(sAddress) & !File.Exists(sAddress))
@@ -144,7 +144,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                             {
                                 ShareDomainWrapper objShare = item;
                                 string strSharePath = objShare.SharePath;
-                                AddContentsInListview(ref objListView, ref strSharePath, ref JdJUEZ, item.DomainName, ref bListViewClosed);
+                                AddContentsInListview(ref objListView, ref strSharePath, ref ListSourceServerNames, item.DomainName, ref bListViewClosed);
                                 objShare.SharePath = strSharePath;
                                 if (bListViewClosed)
                                 {

@@ -133,7 +133,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					else
 					{
 						folderList = lvwFolders;
-						UpdateFolderList(ref folderList, ref strPath, ref JdJUEZ, userName, ref bAddedFromLocalComputer);
+						UpdateFolderList(ref folderList, ref strPath, ref ListSourceServerNames, userName, ref bAddedFromLocalComputer);
 						lvwFolders = folderList;
 					}
 				}
@@ -147,7 +147,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					else
 					{
 						folderList = lvwFolders;
-						UpdateFolderList(ref folderList, ref strPath, ref JdJUEZ, "", ref bAddedFromLocalComputer);
+						UpdateFolderList(ref folderList, ref strPath, ref ListSourceServerNames, "", ref bAddedFromLocalComputer);
 						lvwFolders = folderList;
 					}
 				}

@@ -108,7 +108,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					{
 						frmRevokePermissionWizard objForm = this;
 						objFolderList = lvwFolders;
-						objForm.gac(ref objFolderList, ref sFolderPath, ref JdJUEZ, sDomainKey, ref blnResult);
+						objForm.gac(ref objFolderList, ref sFolderPath, ref ListSourceServerNames, sDomainKey, ref blnResult);
 						lvwFolders = objFolderList;
 						blnAdded = true;
 					}
@@ -123,7 +123,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					{
 						frmRevokePermissionWizard objForm = this;
 						objFolderList = lvwFolders;
-						objForm.gac(ref objFolderList, ref sFolderPath, ref JdJUEZ, "", ref blnResult);
+						objForm.gac(ref objFolderList, ref sFolderPath, ref ListSourceServerNames, "", ref blnResult);
 						lvwFolders = objFolderList;
 						blnAdded = true;
 					}
