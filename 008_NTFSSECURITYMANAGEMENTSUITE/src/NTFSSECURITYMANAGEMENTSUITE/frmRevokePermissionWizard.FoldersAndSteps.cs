@@ -133,7 +133,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				// corrected and tried again.
 				if (blnAdded)
 				{
-					sh8y8Z();
+					lvwFolders_Paint();
 					
 					txtFolderPath.Text = null;
 				}
