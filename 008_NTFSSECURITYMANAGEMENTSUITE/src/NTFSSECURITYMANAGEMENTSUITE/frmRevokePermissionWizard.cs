@@ -379,7 +379,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     else 
                     {
                         lblBanner.Text = "Step 1 of 7: Select server(s) for Shared Folders-list";
-                        SelectLabel.Text = Mm2aaZ;
+                        SelectLabel.Text = strSelectFoldersHelpText;
                     }
                 }
             }
@@ -397,7 +397,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                         else
                         {
                             lblBanner.Text = "Step 2 of 7: Select Shared Folder(s)";
-                            SelectLabel.Text = Mm2aaZ;
+                            SelectLabel.Text = strSelectFoldersHelpText;
                         }
                     }
                 }
@@ -413,7 +413,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                         else
                         {
                             lblBanner.Text = "Step 2 of 7: Select Shared Folder(s)";
-                            SelectLabel.Text = Mm2aaZ;
+                            SelectLabel.Text = strSelectFoldersHelpText;
                         }
                     }                   
                 }
@@ -451,7 +451,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                         if (lngRptID > 220)
                         {
                             lblBanner.Text = "Step 1 of 3: Select shared folder(s)/file(s)";
-                            SelectLabel.Text = Mm2aaZ;
+                            SelectLabel.Text = strSelectFoldersHelpText;
                         }
                     }
                 }
@@ -462,7 +462,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                         if (lngRptID > 220)
                         {
                             lblBanner.Text = "Step 1 of 5: Select shared folder(s)/file(s)";
-                            SelectLabel.Text = Mm2aaZ;
+                            SelectLabel.Text = strSelectFoldersHelpText;
                         }
                     }
                 }
@@ -577,7 +577,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     else
                     {
                         lblBanner.Text = "Step 1 of 7: Select server(s) for Shared Folders-list";
-                        SelectLabel.Text = Mm2aaZ;
+                        SelectLabel.Text = strSelectFoldersHelpText;
                     }
                 }
             }
@@ -593,7 +593,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     else
                     {
                         lblBanner.Text = "Step 2 of 7: Select Shared Folder(s)";
-                        SelectLabel.Text = Mm2aaZ;
+                        SelectLabel.Text = strSelectFoldersHelpText;
                     }
                 }
             }
@@ -604,7 +604,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     if (lngRptID > 220)
                     {
                         lblBanner.Text = "Step 1 of 4: Select Shared Folder(s) / Files";
-                        SelectLabel.Text = Mm2aaZ;
+                        SelectLabel.Text = strSelectFoldersHelpText;
                     }
                 }
             }
