@@ -22,9 +22,9 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 			{
 				string strComputerName = string.Empty;
 				string domainName;
-				string userName;
+				string hostKey;
 				string strPassword = string.Empty;
-				userName = string.Empty;
+				hostKey = string.Empty;
 				string strPath;
 				object response = null;
 				domainName = string.Empty;
@@ -58,12 +58,12 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					return;
 				}
 
-				string userAccount = string.Empty;
+				string netbiosComputerName = string.Empty;
 				if (!mGlob.GB_FullVersion && ReportHelpers.GetComputerNameFromUncPath(strPath, ref strComputerName))
 				{
-					// Fills domainName and userAccount. On failure, response may carry error
+					// Fills domainName and netbiosComputerName. On failure, response may carry error
 					// details for the message below.
-					if (ReportHelpers.GetComputerDomainName(strComputerName, null, null, true, Handle.ToInt32(), ref domainName, ref userAccount, ref response))
+					if (ReportHelpers.GetComputerDomainName(strComputerName, null, null, true, Handle.ToInt32(), ref domainName, ref netbiosComputerName, ref response))
 					{
 						if (ReportHelpers.ISEmpty(domainName))
 						{
@@ -94,7 +94,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				}
 				if (ReportHelpers.GetComputerNameFromUncPath(strPath, ref strComputerName))
 				{
-					if (ReportHelpers.GetComputerDomainName(strComputerName, null, null, true, Handle.ToInt32(), ref domainName, ref userAccount, ref response))
+					if (ReportHelpers.GetComputerDomainName(strComputerName, null, null, true, Handle.ToInt32(), ref domainName, ref netbiosComputerName, ref response))
 					{
 						if (ReportHelpers.ISEmpty(domainName))
 						{
@@ -116,12 +116,13 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					}
 				}
 
-				// A qualified user name is passed to UpdateFolderList only when both the domain
-				// and the account were found. Otherwise an empty string is passed.
-				if (!ReportHelpers.ISEmpty(domainName) & !ReportHelpers.ISEmpty(userAccount))
+				// The host key, "D" + domain + "\" + NetBIOS computer name, is passed to
+				// UpdateFolderList only when both the domain and the computer name were found.
+				// Otherwise an empty string is passed.
+				if (!ReportHelpers.ISEmpty(domainName) & !ReportHelpers.ISEmpty(netbiosComputerName))
 				{
-					userName = string.Empty;
-					userName = "D" + domainName + "\\" + userAccount;
+					hostKey = string.Empty;
+					hostKey = "D" + domainName + "\\" + netbiosComputerName;
 
 					// The path must exist as a folder or a file. The non-short-circuit & means
 					// both checks always run.
@@ -133,7 +134,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					else
 					{
 						folderList = lvwFolders;
-						UpdateFolderList(ref folderList, ref strPath, ref ListSourceServerNames, userName, ref bAddedFromLocalComputer);
+						UpdateFolderList(ref folderList, ref strPath, ref ListSourceServerNames, hostKey, ref bAddedFromLocalComputer);
 						lvwFolders = folderList;
 					}
 				}
