@@ -163,13 +163,13 @@ Partial Public Class frmReplacePermissionsWizard
     ''' here with no handler, so the caller sees it.
     ''' </summary>
     Private Sub CopyRowToListView(ByRef ListView As ListView, ByRef GridRow As DataGridViewRow)
-        Dim lsgfX As ListViewItem
+        Dim objNewItem As ListViewItem
 
-        lsgfX = ListView.Items.Add(GridRow.Cells(0).Value.ToString, GridRow.Cells(0).Value.ToString, "")
-        If lsgfX.SubItems.Count > 1 Then
-            lsgfX.SubItems.Item(0).Text = GridRow.Cells(1).Value.ToString
+        objNewItem = ListView.Items.Add(GridRow.Cells(0).Value.ToString, GridRow.Cells(0).Value.ToString, "")
+        If objNewItem.SubItems.Count > 1 Then
+            objNewItem.SubItems.Item(0).Text = GridRow.Cells(1).Value.ToString
         Else
-            lsgfX.SubItems.Insert(1, New ListViewItem.ListViewSubItem(Nothing, GridRow.Cells(1).Value.ToString))
+            objNewItem.SubItems.Insert(1, New ListViewItem.ListViewSubItem(Nothing, GridRow.Cells(1).Value.ToString))
         End If
 
     End Sub
