@@ -115,18 +115,18 @@ Partial Public Class FrmCopyPermissionsWizard
     Public Sub SaveAccountsListSQLforCopy(ByRef objListView As ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strHostName As String, ByVal strDBName As String)
         Dim bmkMappedToRow As Object
         Dim rowIndex As Short
-        Dim em As Object
+        Dim objConnection As Object
         bmkMappedToRow = Nothing
-        em = Nothing
+        objConnection = Nothing
         Dim bolConnect As Boolean = False
         Dim blnRecordOpened As Boolean = False
         Try
             Call ReportHelpers.ZapSQLTable("[PermissionManagertblCopyAccountsList]", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
-            bolConnect = ReportHelpers.OpenDBConnectionEx(em, strDBName)
+            bolConnect = ReportHelpers.OpenDBConnectionEx(objConnection, strDBName)
             If bolConnect Then
                 ' The "where 1=2" filter gives an empty, column-shaped recordset used only for
                 ' inserts.
-                blnRecordOpened = mGlob.OpenRecordsetEx(em, bmkMappedToRow, "Select * from [PermissionManagertblCopyAccountsList]" & " where 1=2")
+                blnRecordOpened = mGlob.OpenRecordsetEx(objConnection, bmkMappedToRow, "Select * from [PermissionManagertblCopyAccountsList]" & " where 1=2")
                 If blnRecordOpened Then
                     For rowIndex = 0 To objListView.Items.Count - 1
 
@@ -150,12 +150,12 @@ Partial Public Class FrmCopyPermissionsWizard
                     Next
                     Call ReportHelpers.CloseRecordsetEx(bmkMappedToRow)
                 End If
-                Call ReportHelpers.CloseDBConnectionEx(em)
+                Call ReportHelpers.CloseDBConnectionEx(objConnection)
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmCopyPermissionWizard", "SaveAccountsListSQLforGrant")
             Call ReportHelpers.CloseRecordsetEx(bmkMappedToRow)
-            Call ReportHelpers.CloseDBConnectionEx(em)
+            Call ReportHelpers.CloseDBConnectionEx(objConnection)
         Finally
             bmkMappedToRow = Nothing
         End Try
