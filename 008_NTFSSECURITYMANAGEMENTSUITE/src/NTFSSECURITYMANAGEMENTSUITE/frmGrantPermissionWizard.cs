@@ -63,9 +63,9 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				{
 					// Fills domainName and netbiosComputerName. On failure, response may carry error
 					// details for the message below.
-					if (ReportHelpers.GetComputerDomainName(strComputerName, null, null, true, Handle.ToInt32(), ref domainName, ref netbiosComputerName, ref response))
+					if (mGlob.GetComputerDomainName(strComputerName, null, null, true, Handle.ToInt32(), ref domainName, ref netbiosComputerName, ref response))
 					{
-						if (ReportHelpers.ISEmpty(domainName))
+						if (mGlob.ISEmpty(domainName))
 						{
 							Microsoft.VisualBasic.Interaction.MsgBox("Unable to determine the domain to which the computer belongs.", Microsoft.VisualBasic.MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap);
 
@@ -92,11 +92,11 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 						return;
 					}
 				}
-				if (ReportHelpers.GetComputerNameFromUncPath(strPath, ref strComputerName))
+				if (mGlob.GetComputerNameFromUncPath(strPath, ref strComputerName))
 				{
-					if (ReportHelpers.GetComputerDomainName(strComputerName, null, null, true, Handle.ToInt32(), ref domainName, ref netbiosComputerName, ref response))
+					if (mGlob.GetComputerDomainName(strComputerName, null, null, true, Handle.ToInt32(), ref domainName, ref netbiosComputerName, ref response))
 					{
-						if (ReportHelpers.ISEmpty(domainName))
+						if (mGlob.ISEmpty(domainName))
 						{
 							Microsoft.VisualBasic.Interaction.MsgBox("Unable to determine the domain to which the computer belongs.", Microsoft.VisualBasic.MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap);
 							return;
@@ -119,7 +119,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				// The host key, "D" + domain + "\" + NetBIOS computer name, is passed to
 				// UpdateFolderList only when both the domain and the computer name were found.
 				// Otherwise an empty string is passed.
-				if (!ReportHelpers.ISEmpty(domainName) & !ReportHelpers.ISEmpty(netbiosComputerName))
+				if (!mGlob.ISEmpty(domainName) & !mGlob.ISEmpty(netbiosComputerName))
 				{
 					hostKey = string.Empty;
 					hostKey = "D" + domainName + "\\" + netbiosComputerName;
@@ -505,11 +505,11 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 0)
 				{
                     Rs = RuntimeHelpers.GetObjectValue(Microsoft.VisualBasic.Interaction.CreateObject("ADODB.Recordset", ""));
-					Exists = ReportHelpers.OpenRecordSet(ref Rs, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " + ReportHelpers.Quotes(TaskName) + " And [Enum Object Type] = " + ReportHelpers.Quotes(ObjectType), RuntimeHelpers.GetObjectValue(Cn), ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly);
+					Exists = ReportHelpers.OpenRecordSet(ref Rs, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " + mGlob.Quotes(TaskName) + " And [Enum Object Type] = " + mGlob.Quotes(ObjectType), RuntimeHelpers.GetObjectValue(Cn), ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly);
 				}
 				else if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 1)
 				{
-					Exists = mGlob.OpenRecordsetEx(ref Cn, ref Rs, "Select * from [" + strTablePrefix + "tblHostsListForObjectEnum] where [TaskName] = " + ReportHelpers.Quotes(TaskName) + " And [Enum Object Type] = " + ReportHelpers.Quotes(ObjectType));
+					Exists = mGlob.OpenRecordsetEx(ref Cn, ref Rs, "Select * from [" + strTablePrefix + "tblHostsListForObjectEnum] where [TaskName] = " + mGlob.Quotes(TaskName) + " And [Enum Object Type] = " + mGlob.Quotes(ObjectType));
 
 				}
 				if (Exists)
@@ -525,7 +525,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 						}
 						// Status rows store the source as a UNC host, such as "\\PC", so the
 						// prefix is added before matching.
-						string sSQL = "Select * from [" + strTablePrefix + "tblStatus] where [Src] = " + ReportHelpers.Quotes(@"\\" + ComputerName) + "  And [ReportName] = " + ReportHelpers.Quotes(strReportPath);
+						string sSQL = "Select * from [" + strTablePrefix + "tblStatus] where [Src] = " + mGlob.Quotes(@"\\" + ComputerName) + "  And [ReportName] = " + mGlob.Quotes(strReportPath);
 						if (!ReportHelpers.HasData(ref sSQL, ref ReportPath))
 						{
 							bRet = true;

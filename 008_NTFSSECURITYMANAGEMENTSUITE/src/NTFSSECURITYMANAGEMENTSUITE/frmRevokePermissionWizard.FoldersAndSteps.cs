@@ -63,9 +63,9 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				{
 					// Outside the full version, a path is refused when its computer's domain
 					// cannot be resolved or resolves to an empty name.
-					if (NtfsSecurityReports.ReportHelpers.GetComputerDomainName(sComputerName, null, null, true, this.Handle.ToInt32(), ref sDomainName, ref sHostName, ref objError))
+					if (NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(sComputerName, null, null, true, this.Handle.ToInt32(), ref sDomainName, ref sHostName, ref objError))
 					{
-						if (NtfsSecurityReports.ReportHelpers.ISEmpty(sDomainName))
+						if (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(sDomainName))
 						{
 							Microsoft.VisualBasic.Interaction.MsgBox("Unable to determine the domain to which the computer belongs.", Microsoft.VisualBasic.MsgBoxStyle.Exclamation, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap);
 							return;
@@ -87,14 +87,14 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				}
 				// The name and domain are looked up again for every version, because the domain
 				// key below is built from this second lookup.
-				NtfsSecurityReports.ReportHelpers.GetComputerNameFromUncPath(sFolderPath, ref sComputerName);
+				NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(sFolderPath, ref sComputerName);
 				
-				NtfsSecurityReports.ReportHelpers.GetComputerDomainName(sComputerName, null, null, true, this.Handle.ToInt32(), ref sDomainName, ref sHostName, ref objError);
+				NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(sComputerName, null, null, true, this.Handle.ToInt32(), ref sDomainName, ref sHostName, ref objError);
 				
 				// A key is built only when both the domain and the host are known. For example,
 				// domain CORP and host FS01 give "DCORP\FS01". Otherwise the folder is added with
 				// an empty key.
-				if (!NtfsSecurityReports.ReportHelpers.ISEmpty(sDomainName) & !NtfsSecurityReports.ReportHelpers.ISEmpty(sHostName))
+				if (!NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(sDomainName) & !NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(sHostName))
 				{
 					sDomainKey = string.Empty;
 					sDomainKey = "D" + sDomainName + "\\" + sHostName;
@@ -691,11 +691,11 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 0)
 				{
 					objRs = Microsoft.VisualBasic.Interaction.CreateObject("ADODB.Recordset", "");
-					blnRecordExist = NtfsSecurityReports.ReportHelpers.OpenRecordSet(ref objRs, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " + NtfsSecurityReports.ReportHelpers.Quotes(sDynamicathourizationReportname) + " And [Enum Object Type] = " + NtfsSecurityReports.ReportHelpers.Quotes(strenumobjtype), objConn, NtfsSecurityReports.ReportHelpers.CursorTypes.adOpenForwardOnly, NtfsSecurityReports.ReportHelpers.LockTypes.adLockReadOnly);
+					blnRecordExist = NtfsSecurityReports.ReportHelpers.OpenRecordSet(ref objRs, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " + NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sDynamicathourizationReportname) + " And [Enum Object Type] = " + NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strenumobjtype), objConn, NtfsSecurityReports.ReportHelpers.CursorTypes.adOpenForwardOnly, NtfsSecurityReports.ReportHelpers.LockTypes.adLockReadOnly);
 				}
 				else if (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase == 1)
 				{
-					blnRecordExist = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(ref objConn, ref objRs, "Select * from [" + sSQLQuery + "tblHostsListForObjectEnum] where [TaskName] = " + NtfsSecurityReports.ReportHelpers.Quotes(sDynamicathourizationReportname) + " And [Enum Object Type] = " + NtfsSecurityReports.ReportHelpers.Quotes(strenumobjtype));
+					blnRecordExist = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(ref objConn, ref objRs, "Select * from [" + sSQLQuery + "tblHostsListForObjectEnum] where [TaskName] = " + NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sDynamicathourizationReportname) + " And [Enum Object Type] = " + NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strenumobjtype));
 				}
 				if (blnRecordExist)
 				{
@@ -712,7 +712,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 						
 						
 						//'Source
-						string sSQLQuery1 = "Select * from [" + sSQLQuery + "tblStatus] where [Src] = " + NtfsSecurityReports.ReportHelpers.Quotes("\\\\" + strEnumobjTypeHostName) + "  And [ReportName] = " + NtfsSecurityReports.ReportHelpers.Quotes(enumobjtype);
+						string sSQLQuery1 = "Select * from [" + sSQLQuery + "tblStatus] where [Src] = " + NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\\\" + strEnumobjTypeHostName) + "  And [ReportName] = " + NTFSSecurityManagementSuiteCommon.mGlob.Quotes(enumobjtype);
 						// strhostname is passed by ref to HasData on each check. The scan stops at
 						// the first host without status data.
 						if (!NtfsSecurityReports.ReportHelpers.HasData(ref sSQLQuery1, ref strhostname))

@@ -589,9 +589,9 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                                 // A failed lookup returns false, and objErr may then carry the
                                 // error details. An empty domain after a successful lookup is also
                                 // treated as a failure.
-                                if (NtfsSecurityReports.ReportHelpers.GetComputerDomainName(LscomputerName, null, null, true, this.Handle.ToInt32(), ref LsDomain, ref LsDomainController, ref objErr))
+                                if (NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(LscomputerName, null, null, true, this.Handle.ToInt32(), ref LsDomain, ref LsDomainController, ref objErr))
                                 {
-                                    if (NtfsSecurityReports.ReportHelpers.ISEmpty(LsDomain))
+                                    if (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(LsDomain))
                                     {
                                         Interaction.MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap);
                                         cboSavedUserProfiiles.Text = "--Select a Profile--";
@@ -618,11 +618,11 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 
                             // This lookup runs for every build. The block above runs only when
                             // GB_FullVersion is false.
-                            if (NtfsSecurityReports.ReportHelpers.GetComputerNameFromUncPath(LsPath, ref LscomputerName))
+                            if (NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(LsPath, ref LscomputerName))
                             {
-                                if (NtfsSecurityReports.ReportHelpers.GetComputerDomainName(LscomputerName, null, null, true, this.Handle.ToInt32(), ref LsDomain, ref LsDomainController, ref objErr))
+                                if (NTFSSecurityManagementSuiteCommon.mGlob.GetComputerDomainName(LscomputerName, null, null, true, this.Handle.ToInt32(), ref LsDomain, ref LsDomainController, ref objErr))
                                 {
-                                    if (NtfsSecurityReports.ReportHelpers.ISEmpty(LsDomain))
+                                    if (NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(LsDomain))
                                     {
                                         Interaction.MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap);
                                         cboSavedUserProfiiles.Text = "--Select a Profile--";
