@@ -327,7 +327,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         {
             set
             {
-                eky = value;
+                _permissionInfo = value;
             }
         }
 
@@ -380,13 +380,13 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 
         private void frmAuditWizard_FormClosing(object sender, FormClosingEventArgs e)
         {
-            if (eky.IsDialogCancelled)
+            if (_permissionInfo.IsDialogCancelled)
             {
                 DialogResult iResponse = MessageBox.Show("Are you sure you want to close the Grant Permissions wizard?", mVariables.GStr_MsgCap, MessageBoxButtons.YesNo, MessageBoxIcon.Question);
                 if (iResponse == DialogResult.No)
                 {
                     e.Cancel = true;
-                    eky.IsDialogCancelled = true;
+                    _permissionInfo.IsDialogCancelled = true;
                     DialogResult = DialogResult.Cancel;
                 }
             }
@@ -417,7 +417,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                 }
 
                 //assign reportkey
-                eky.ReportKey = REPORT_ID;
+                _permissionInfo.ReportKey = REPORT_ID;
                 if (ADConnectionManager.BackEndDatabase == ADConnectionManager.enumBackEndDatabase.MicrosoftAccess)
                 {
                     mDataAccess.GObj_DataHandler.CheckDb("Permission Manager");
@@ -465,9 +465,9 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                 }
 
                 // Initialize the step and value
-                this.ekb = 6;
+                this._finalStep = 6;
                 // Start with first step
-                this.ekc = 1;
+                this._currentStep = 1;
                 // Initialize the banner title and navigation button title
                 LoadBannerTitle();
                 // Activate the first panel
@@ -509,18 +509,18 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         private void LoadBannerTitle()
         {
             short nReportId = 0;
-            if (ekc > 0)
+            if (_currentStep > 0)
             {
                 string withBlock = REPORT_ID;
                 nReportId = Conversions.ToShort(Strings.Replace(withBlock, "Report", ""));
             }
 
-            if (ekc == 11)
+            if (_currentStep == 11)
             {
                 lblBanner.Text = "Step 1 of 7: Select Report";
                 lblBannerDescription.Text = "This window shows the list of Built-in reports available for the selected Built-in report category. Select any Report to proceed.";
             }
-            else if (ekc == 51)
+            else if (_currentStep == 51)
             {
                 if (nReportId > 200 & nReportId < 300)
                 {
@@ -536,7 +536,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (ekc == 3)
+            else if (_currentStep == 3)
             {
                 if (nReportId > 200 & nReportId < 300)
                 {
@@ -552,7 +552,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (ekc == 1)
+            else if (_currentStep == 1)
             {
                 if (nReportId > 200 & nReportId < 300)
                 {
@@ -563,7 +563,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (ekc == 44)
+            else if (_currentStep == 44)
             {
                 if (nReportId > 200 & nReportId < 300)
                 {
@@ -574,7 +574,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (ekc == 2)
+            else if (_currentStep == 2)
             {
                 if (nReportId > 200 & nReportId < 300)
                 {
@@ -585,7 +585,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (ekc == 41)
+            else if (_currentStep == 41)
             {
                 if (nReportId > 200 & nReportId < 300)
                 {
@@ -596,7 +596,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (ekc == 5)
+            else if (_currentStep == 5)
             {
                 if (nReportId > 200 & nReportId < 300)
                 {
@@ -607,7 +607,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (ekc == 6)
+            else if (_currentStep == 6)
             {
                 if (nReportId > 200 & nReportId < 300)
                 {
@@ -619,7 +619,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (ekc == 7)
+            else if (_currentStep == 7)
             {
                 if (nReportId > 200 & nReportId < 300)
                 {
@@ -630,7 +630,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (ekc == 4)
+            else if (_currentStep == 4)
             {
                 if (nReportId > 200 & nReportId < 300)
                 {
@@ -646,18 +646,18 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         private void LoadBannerTitle_Backup()
         {
             short nReportId = 0;
-            if (ekc > 0)
+            if (_currentStep > 0)
             {
                 string withBlock = REPORT_ID;
                 nReportId = Conversions.ToShort(Strings.Replace(withBlock, "Report", ""));
             }
 
-            if (ekc == 11)
+            if (_currentStep == 11)
             {
                 lblBanner.Text = "Step 1 of 7: Select Report";
                 lblBannerDescription.Text = "This window shows the list of Built-in reports available for the selected Built-in report category. Select any Report to proceed.";
             }
-            else if (ekc == 51)
+            else if (_currentStep == 51)
             {
                 if (nReportId > 200 & nReportId < 300)
                 {
@@ -673,7 +673,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (ekc == 3)
+            else if (_currentStep == 3)
             {
                 if (nReportId > 200 & nReportId < 300)
                 {
@@ -689,7 +689,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (ekc == 1)
+            else if (_currentStep == 1)
             {
                 if (nReportId > 200 & nReportId < 300)
                 {
@@ -700,7 +700,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (ekc == 44)
+            else if (_currentStep == 44)
             {
                 if (nReportId > 200 & nReportId < 300)
                 {
@@ -711,7 +711,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (ekc == 2)
+            else if (_currentStep == 2)
             {
                 if (nReportId > 200 & nReportId < 300)
                 {
@@ -722,7 +722,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (ekc == 41)
+            else if (_currentStep == 41)
             {
                 if (nReportId > 200 & nReportId < 300)
                 {
@@ -734,7 +734,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (ekc == 4)
+            else if (_currentStep == 4)
             {
                 if (nReportId > 200 & nReportId < 300)
                 {
@@ -746,7 +746,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (ekc == 7)
+            else if (_currentStep == 7)
             {
                 if (nReportId > 200 & nReportId < 300)
                 {
@@ -763,20 +763,20 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         {
             short nReportId = 0;
             // Check Report Id
-            if (ekc > 1)
+            if (_currentStep > 1)
             {
-                string withBlock = eky.ReportKey;
+                string withBlock = _permissionInfo.ReportKey;
                 nReportId = Conversions.ToShort(Strings.Replace(withBlock, "Report", ""));
             }
 
             lblBanner.Text = "";
             lblBannerDescription.Text = "";
-            if (ekc == 1)
+            if (_currentStep == 1)
             {
                 lblBanner.Text = ":  Select Report";
                 lblBannerDescription.Text = "This window shows the list of Built-in reports available for the selected Built-in report category. Select any Report to proceed.";
             }
-            else if (ekc == 2)
+            else if (_currentStep == 2)
             {
                 if (nReportId > 200 & nReportId < 300)
                 {
@@ -792,7 +792,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (ekc == 3)
+            else if (_currentStep == 3)
             {
                 if (nReportId > 200 & nReportId < 300)
                 {
@@ -808,7 +808,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (ekc == 4)
+            else if (_currentStep == 4)
             {
                 if (nReportId > 200 & nReportId < 300)
                 {
@@ -819,7 +819,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (ekc == 5)
+            else if (_currentStep == 5)
             {
                 if (nReportId > 200 & nReportId < 300)
                 {
@@ -886,7 +886,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 
         private void cmdClose_Click(object eventSender, EventArgs eventArgs)
         {
-            eky.IsDialogCancelled = true;
+            _permissionInfo.IsDialogCancelled = true;
             Close();
         }
 
@@ -905,7 +905,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                 mGlobal.
                 ConOjbs_Remove();
                 // Check for the step count and page index for validation
-                if (ekc == 2)
+                if (_currentStep == 2)
                 {
                     if (lvwSelectedAccounts.Items.Count == 0)
                     {
@@ -913,7 +913,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                         return;
                     }
                 }
-                else if (ekc == 3)
+                else if (_currentStep == 3)
                 {
                     TreeView permTree = tvwPermList;
                     bool hasCheckedNodes = chkTreeViewNodes(ref permTree);
@@ -941,7 +941,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                         return;
                     }
                 }
-                else if (ekc == 4)
+                else if (_currentStep == 4)
                 {
                     if (!(chkDefaultRule.Checked | chkReplacePermissions.Checked | chkRemoveAndReplace.Checked))
                     {
@@ -962,7 +962,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                         return;
                     }
                 }
-                else if (ekc == 5 && !IsSearchLoaded && !string.IsNullOrEmpty(txtName.Text.Trim()) && IsExists(txtName.Text.Trim()))
+                else if (_currentStep == 5 && !IsSearchLoaded && !string.IsNullOrEmpty(txtName.Text.Trim()) && IsExists(txtName.Text.Trim()))
                 {
                     // Template Check
                     Interaction.MsgBox("Template already exists.", MsgBoxStyle.Information, mVariables.GStr_MsgCap);
@@ -977,9 +977,9 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     return;
                 }
                 
-                if (ekc < ekb)
+                if (_currentStep < _finalStep)
                 {
-                    ekc = (short)(ekc + 1);
+                    _currentStep = (short)(_currentStep + 1);
                 }
 
                 cmdOK.Enabled = true;

@@ -174,7 +174,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 
 
 		/// <summary>
-		/// Shows the wizard page chosen by ekc (1 to 6) and hides all others. Each branch must hide
+		/// Shows the wizard page chosen by _currentStep (1 to 6) and hides all others. Each branch must hide
 		/// every other panel, or two pages overlap.
 		/// </summary>
 		public void ToggleFrames()
@@ -192,7 +192,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					string strSearchName = hgk.Text.Trim();
 
 					// Both Finish checks depend on cmdCancel.Text, which is set to "&Finish" at
-					// the end of this method once ekc reaches ekb.
+					// the end of this method once _currentStep reaches _finalStep.
 					if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(cmdCancel.Text, "&Finish", false) == 0 & IsSearchLoaded)
 					{
 						cmdCancel.Enabled = false;
@@ -224,14 +224,14 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					}
 				}
 
-				if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(eky.ReportKey, "", false) != 0)
+				if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(_permissionInfo.ReportKey, "", false) != 0)
 				{
 					// ReportKey is expected to look like "Report230", which gives 230. A
 					// non-numeric remainder makes ToShort throw, which the handler below logs.
-					ReportItem = Microsoft.VisualBasic.CompilerServices.Conversions.ToShort(Microsoft.VisualBasic.Strings.Replace(eky.ReportKey, "Report", "", 1, -1, Microsoft.VisualBasic.CompareMethod.Binary));
+					ReportItem = Microsoft.VisualBasic.CompilerServices.Conversions.ToShort(Microsoft.VisualBasic.Strings.Replace(_permissionInfo.ReportKey, "Report", "", 1, -1, Microsoft.VisualBasic.CompareMethod.Binary));
 				}
 
-				if (ekc == 1)
+				if (_currentStep == 1)
 				{
 					pnlFolders.Visible = true;
 					pnlFolders.BringToFront();
@@ -256,7 +256,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 
 
 				}
-				else if (ekc == 2)
+				else if (_currentStep == 2)
 				{
 					pnlAccountsSelection.Visible = true;
 					pnlFolders.Visible = false;
@@ -268,7 +268,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 
 
 				}
-				else if (ekc == 3)
+				else if (_currentStep == 3)
 				{
 					pnlPermissions.Visible = true;
 					pnlFolders.Visible = false;
@@ -281,7 +281,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					// Selecting Nodes[0] requires the permission tree to have at least one node.
 					hhq.SelectedNode = hhq.Nodes[0];
 				}
-				else if (ekc == 4)
+				else if (_currentStep == 4)
 				{
 					pnlFolders.Visible = false;
 					pnlAccountsSelection.Visible = false;
@@ -291,7 +291,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					hgv.Visible = true;
 					hgv.BringToFront();
 				}
-				else if (ekc == 5)
+				else if (_currentStep == 5)
 				{
 					hgi.Visible = true;
 					pnlFolders.Visible = false;
@@ -301,7 +301,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					pnlSummary.Visible = false;
 					hgi.BringToFront();
 				}
-				else if (ekc == 6)
+				else if (_currentStep == 6)
 				{
 					// Permissions are collected before LoadSummary runs so that the summary lists
 					// the current selection.
@@ -316,7 +316,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					pnlSummary.BringToFront();
 				}
 
-				if (ekc == ekb)
+				if (_currentStep == _finalStep)
 				{
 					cmdCancel.Text = "&Finish";
 				}
