@@ -153,7 +153,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 		}
 		
 		/// <summary>
-		/// Moves the wizard to the page given by fxq, and handles Finish. Each page branch shows
+		/// Moves the wizard to the page given by _currentFrame, and handles Finish. Each page branch shows
 		/// one panel and hides the others. The panels are the same set, checked in the same order,
 		/// in every branch.
 		/// </summary>
@@ -253,25 +253,25 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 						// otherwise.
 						if (RevokeMode == 0)
 						{
-							fxq = 5;
+							_currentFrame = 5;
 						}
 						else
 						{
-							fxq = 6;
+							_currentFrame = 6;
 						}
 					}
 				}
 				
 				fzq();
 				// at this point the key will become REPORT_KEY where key is the report number
-				if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(fyr.ReportKey, "", false) != 0)
+				if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(_permissionManagerInfo.ReportKey, "", false) != 0)
 				{
 					// The key has "Report" removed and is read as a number, so "Report12" gives
 					// 12. Any key that is not numeric throws, and the catch below logs it.
-					lRes = Microsoft.VisualBasic.CompilerServices.Conversions.ToShort(Microsoft.VisualBasic.Strings.Replace(fyr.ReportKey, "Report", "", 1, -1, Microsoft.VisualBasic.CompareMethod.Binary));
+					lRes = Microsoft.VisualBasic.CompilerServices.Conversions.ToShort(Microsoft.VisualBasic.Strings.Replace(_permissionManagerInfo.ReportKey, "Report", "", 1, -1, Microsoft.VisualBasic.CompareMethod.Binary));
 				}
 				
-				if (fxq == 1) // the first frame
+				if (_currentFrame == 1) // the first frame
 				{
 					cmdOK.Enabled = false;
 					pnlRevokeOptions.Visible = true;
@@ -284,7 +284,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					ZXfcp.Visible = false;
 					LR5v1.Visible = false;
 				}
-				else if (fxq == 2)
+				else if (_currentFrame == 2)
 				{
 					pnlFolders.Visible = true;
 					pnlRevokeOptions.Visible = false;
@@ -296,7 +296,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					ZXfcp.Visible = false;
 					LR5v1.Visible = false;
 				}
-				else if (fxq == 3) // this is the method frame
+				else if (_currentFrame == 3) // this is the method frame
 				{
 					if (RevokeMode == 1)
 					{
@@ -335,7 +335,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 						
 					}
 				}
-				else if (fxq == 4)
+				else if (_currentFrame == 4)
 				{
 					if (RevokeMode == 1)
 					{
@@ -370,13 +370,13 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 							hpy.BringToFront();
 							// In RevokeMode 0 this page is treated as the last one, so the Finish
 							// and Close captions are applied below.
-							fxq = fxp;
+							_currentFrame = _finalFrame;
 							cmdCancel.Text = "&Finish";
 						}
 					}
 					
 				}
-				else if (fxq == 5)
+				else if (_currentFrame == 5)
 				{
 					if (RevokeMode == 1)
 					{
@@ -396,7 +396,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					}
 					
 				}
-				else if (fxq == 6 && !string.Equals(cmdCancel.Text, "&Finish"))
+				else if (_currentFrame == 6 && !string.Equals(cmdCancel.Text, "&Finish"))
 				{
 					// Avoid pressing finish again
 					ZXfcp.Visible = false;
@@ -405,7 +405,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					hpy.BringToFront();
 				}
 				// enable the finish button on the last frame
-				if (fxq == fxp)
+				if (_currentFrame == _finalFrame)
 				{
 					cmdCancel.Text = "&Finish";
 					cmdClose.Text = "&Close";
@@ -421,7 +421,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 			}
 		}
 		/// <summary>
-		/// Fills fyr with the folders, the accounts, the removal options and the sub-folder rules,
+		/// Fills _permissionManagerInfo with the folders, the accounts, the removal options and the sub-folder rules,
 		/// and sets DialogResult to OK. SelectedOptions holds readable lines describing the chosen
 		/// options.
 		/// </summary>
@@ -540,37 +540,37 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				
 				CollectSelectedPermissions();
 				
-				fyr.ApplyPermissions = ApplyPermissionList;
+				_permissionManagerInfo.ApplyPermissions = ApplyPermissionList;
 				
-				fyr.SharedFolderCounter = System.Convert.ToString(lTotalItems);
-				fyr.GroupsRequired = false;
-				fyr.SharedFolderList = FolderList;
-				fyr.IsDialogCancelled = false;
-				fyr.SelectedAceTypeList = lstAccessMaskList;
-				fyr.SearchReportName = strReportName;
+				_permissionManagerInfo.SharedFolderCounter = System.Convert.ToString(lTotalItems);
+				_permissionManagerInfo.GroupsRequired = false;
+				_permissionManagerInfo.SharedFolderList = FolderList;
+				_permissionManagerInfo.IsDialogCancelled = false;
+				_permissionManagerInfo.SelectedAceTypeList = lstAccessMaskList;
+				_permissionManagerInfo.SearchReportName = strReportName;
 				// Each IIf turns a check state into a plain bool. ExactMatch, ApplySubDirs and
 				// ApplySubFiles read CheckState, so an Indeterminate box counts as false.
-				fyr.RemoveAllAccount = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(hql.Checked, true, false));
-				fyr.RemoveSelectedAccount = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(rdbSpecific.Checked, true, false));
-				fyr.RemoveoptionAllAccount = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(radAllAccounts.Checked, true, false));
-				fyr.RemoveoptionselectedAccount = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(radselectedAccounts.Checked, true, false));
-				fyr.RemoveallPermissionsEntry = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(chkAllPermission.Checked, true, false));
-				fyr.RemoveselectedPermissionsEntry = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(chkAppyDACL.Checked, true, false));
+				_permissionManagerInfo.RemoveAllAccount = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(hql.Checked, true, false));
+				_permissionManagerInfo.RemoveSelectedAccount = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(rdbSpecific.Checked, true, false));
+				_permissionManagerInfo.RemoveoptionAllAccount = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(radAllAccounts.Checked, true, false));
+				_permissionManagerInfo.RemoveoptionselectedAccount = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(radselectedAccounts.Checked, true, false));
+				_permissionManagerInfo.RemoveallPermissionsEntry = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(chkAllPermission.Checked, true, false));
+				_permissionManagerInfo.RemoveselectedPermissionsEntry = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(chkAppyDACL.Checked, true, false));
 				
-				fyr.ExactMatch = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(hqn.CheckState == System.Windows.Forms.CheckState.Checked, true, false));
-				fyr.ApplySubDirs = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(hqw.CheckState == System.Windows.Forms.CheckState.Checked, true, false));
-				fyr.ApplySubFiles = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(hqx.CheckState == System.Windows.Forms.CheckState.Checked, true, false));
-				fyr.RemoveOrphanedAccount = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(hra.Checked, true, false));
-				fyr.OrphanedSID = SelectedOrphanedSID;
+				_permissionManagerInfo.ExactMatch = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(hqn.CheckState == System.Windows.Forms.CheckState.Checked, true, false));
+				_permissionManagerInfo.ApplySubDirs = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(hqw.CheckState == System.Windows.Forms.CheckState.Checked, true, false));
+				_permissionManagerInfo.ApplySubFiles = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(hqx.CheckState == System.Windows.Forms.CheckState.Checked, true, false));
+				_permissionManagerInfo.RemoveOrphanedAccount = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(hra.Checked, true, false));
+				_permissionManagerInfo.OrphanedSID = SelectedOrphanedSID;
 				
 				// SelectedAccounts is assigned only in selected-account mode. In the other mode
-				// fyr keeps whatever list it already held.
+				// _permissionManagerInfo keeps whatever list it already held.
 				if (rdbSpecific.Checked)
 				{
-					fyr.SelectedAccounts = TrusteeList;
+					_permissionManagerInfo.SelectedAccounts = TrusteeList;
 				}
 				
-				fyr.SearchStartStringList = SearchStartStringlist;
+				_permissionManagerInfo.SearchStartStringList = SearchStartStringlist;
 				if (SearchStartStringlist.Count != 0)
 				{
 					Permissions.Add("Revoke sub-folders that starts with: ");
@@ -586,7 +586,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 						}
 					}
 				}
-				fyr.SearchEndStringList = SearchEndStringlist;
+				_permissionManagerInfo.SearchEndStringList = SearchEndStringlist;
 				if (SearchEndStringlist.Count != 0)
 				{
 					Permissions.Add("Revoke sub-folders that ends with: ");
@@ -601,31 +601,31 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					}
 				}
 				
-				fyr.ApplyLeafNodes = ApplyLeafNodes;
-				if (fyr.ApplyLeafNodes)
+				_permissionManagerInfo.ApplyLeafNodes = ApplyLeafNodes;
+				if (_permissionManagerInfo.ApplyLeafNodes)
 				{
 					Permissions.Add("Revoke accounts only from all leaf nodes in the shared folder");
 				}
-				fyr.Subfolderlevel = Subfolderlevel;
-				fyr.RevokeSuffix = RevokeSuffix;
-				fyr.IncludeLevels = IncludeLevels;
+				_permissionManagerInfo.Subfolderlevel = Subfolderlevel;
+				_permissionManagerInfo.RevokeSuffix = RevokeSuffix;
+				_permissionManagerInfo.IncludeLevels = IncludeLevels;
 				
-				fyr.ApplyUptoNlevel = ApplyUptoNlevel;
-				if (fyr.ApplyUptoNlevel)
+				_permissionManagerInfo.ApplyUptoNlevel = ApplyUptoNlevel;
+				if (_permissionManagerInfo.ApplyUptoNlevel)
 				{
 					// The level text is Subfolderlevel followed by RevokeSuffix. For example, 3
 					// and "rd" give "Apply upto 3rd level(s)...".
-					Permissions.Add("Apply upto " + fyr.Subfolderlevel.ToString() + fyr.RevokeSuffix + " level(s) of sub-folder(s) in the shared folder");
+					Permissions.Add("Apply upto " + _permissionManagerInfo.Subfolderlevel.ToString() + _permissionManagerInfo.RevokeSuffix + " level(s) of sub-folder(s) in the shared folder");
 				}
-				fyr.ApplyonNlevel = ApplyonNlevel;
-				if (fyr.ApplyonNlevel)
+				_permissionManagerInfo.ApplyonNlevel = ApplyonNlevel;
+				if (_permissionManagerInfo.ApplyonNlevel)
 				{
-					Permissions.Add("Apply only on " + fyr.Subfolderlevel.ToString() + fyr.RevokeSuffix + " level of sub-folder(s) in the shared folder");
+					Permissions.Add("Apply only on " + _permissionManagerInfo.Subfolderlevel.ToString() + _permissionManagerInfo.RevokeSuffix + " level of sub-folder(s) in the shared folder");
 				}
-				fyr.ApplyafterNlevel = ApplyafterNlevel;
-				if (fyr.ApplyafterNlevel)
+				_permissionManagerInfo.ApplyafterNlevel = ApplyafterNlevel;
+				if (_permissionManagerInfo.ApplyafterNlevel)
 				{
-					Permissions.Add("Apply after " + fyr.Subfolderlevel.ToString() + fyr.RevokeSuffix + " level(s) of sub-folder(s) in the shared folder");
+					Permissions.Add("Apply after " + _permissionManagerInfo.Subfolderlevel.ToString() + _permissionManagerInfo.RevokeSuffix + " level(s) of sub-folder(s) in the shared folder");
 				}
 				
 				if (hqx.Checked)
@@ -633,7 +633,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					Permissions.Add(hqx.Text.Replace("&", ""));
 				}
 				
-				fyr.SelectedOptions = Permissions;
+				_permissionManagerInfo.SelectedOptions = Permissions;
 				
 				// LockWindowUpdate(0) releases any window update lock, so the form redraws
 				// normally afterwards.

@@ -142,12 +142,12 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         }
 
         /// <summary>
-        /// Write-only. The form reads and updates fyr directly, so it must be set before the form
+        /// Write-only. The form reads and updates _permissionManagerInfo directly, so it must be set before the form
         /// loads or Load and closing will fail.
         /// </summary>
         public PermissionManagerinfo ManagerSelectionInfoObject
         {
-            set { fyr = value; }
+            set { _permissionManagerInfo = value; }
         }
 
         public bool IsInputFromActionPane
@@ -204,14 +204,14 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         private void frmRevokePermissionWizard_FormClosing(object eventSender, FormClosingEventArgs eventArgs)
         {
 
-            if (fyr.IsDialogCancelled)
+            if (_permissionManagerInfo.IsDialogCancelled)
             {
                 DialogResult vntReply;
                 vntReply = MessageBox.Show("Are you sure you want to close the Revoke Permissions wizard?", mVariables.GStr_MsgCap, MessageBoxButtons.YesNo, MessageBoxIcon.Question);
                 if (vntReply == DialogResult.No)
                 {
                     eventArgs.Cancel = true;
-                    fyr.IsDialogCancelled = true;
+                    _permissionManagerInfo.IsDialogCancelled = true;
                     DialogResult = DialogResult.Cancel;
                     return;
                 }
@@ -246,9 +246,9 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                 }
 
 
-                // ReportKey has to be set from REPORT_ID before any code reads fyr.ReportKey.
+                // ReportKey has to be set from REPORT_ID before any code reads _permissionManagerInfo.ReportKey.
                 // SetMultilingualText parses that key into a number.
-                fyr.ReportKey = REPORT_ID.ToString();
+                _permissionManagerInfo.ReportKey = REPORT_ID.ToString();
 
                 // The "Permission Manager" storage is checked only after ReportKey has been
                 // assigned. It follows the same back-end split as above.
@@ -298,15 +298,15 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                 cmdOK.Enabled = false;
                 cmdCancel.Enabled = true;
 
-                // fxp is the last step number and fxq is the current step. Next only moves forward
-                // while fxq < fxp, so with fxp = 6 the wizard stops at step 6 however often Next
+                // _finalFrame is the last step number and _currentFrame is the current step. Next only moves forward
+                // while _currentFrame < _finalFrame, so with _finalFrame = 6 the wizard stops at step 6 however often Next
                 // is pressed.
-                fxp = 6;
+                _finalFrame = 6;
                 // The wizard always opens on step 1, the revoke option step. The step-1 check in
                 // cmdCancel_Click therefore runs before anything else is validated.
-                fxq = 1;
+                _currentFrame = 1;
 
-                // The banner and help text are set for the initial step, so fxq has to be assigned
+                // The banner and help text are set for the initial step, so _currentFrame has to be assigned
                 // before this call.
                 frmRevokePermissionWizard_ActivateJob();
 
@@ -342,7 +342,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         }
 
         /// <summary>
-        /// Sets the banner and help text for the current step fxq. The wording depends on
+        /// Sets the banner and help text for the current step _currentFrame. The wording depends on
         /// RevokeMode: mode 0 is a 3-step flow and mode 1 is a 5-step flow. Text changes only when
         /// the numeric report ID is above 220 and below 300.
         /// </summary>
@@ -353,18 +353,18 @@ namespace NTFSSECURITYMANAGEMENTSUITE
             // The report number is taken from REPORT_ID with "Report" removed, so "Report225"
             // becomes 225. Conversions.ToShort throws if anything non-numeric is left or the value
             // does not fit in a short.
-            if (fxq > 0)
+            if (_currentFrame > 0)
             {
                 string argElmStr11 = REPORT_ID;
                 lngRptID = Conversions.ToShort(Strings.Replace(argElmStr11, "Report", "", 1, -1, CompareMethod.Binary));
             }
 
-            if (fxq == 11)
+            if (_currentFrame == 11)
             {
                 lblBanner.Text = "Step 1 of 7: Select Report";
                 SelectLabel.Text = "This window shows the list of Built-in reports available for the selected Built-in report category. Select any Report to proceed.";
             }
-            else if (fxq == 51) // server(s)/Scan Profile(s) for Users & Groups
+            else if (_currentFrame == 51) // server(s)/Scan Profile(s) for Users & Groups
             {
                 // IDs from 201 to 220 get the shared-folder wording and IDs from 221 to 299 get
                 // the users-and-groups wording. Outside 201 to 299 the labels keep their previous
@@ -383,7 +383,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (fxq == 3) // select user/group account(s)
+            else if (_currentFrame == 3) // select user/group account(s)
             {
                 if (RevokeMode == 0)
                 {
@@ -418,7 +418,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }                   
                 }
             }
-            else if (fxq == 1)
+            else if (_currentFrame == 1)
             {
                 if ((lngRptID > 200) & (lngRptID < 300))
                 {
@@ -431,7 +431,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (fxq == 44) // select shared folder(s)/files
+            else if (_currentFrame == 44) // select shared folder(s)/files
             {
                 if ((lngRptID > 200) & (lngRptID < 300))
                 {
@@ -442,7 +442,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (fxq == 2)
+            else if (_currentFrame == 2)
             {
                 if (RevokeMode == 0)
                 {
@@ -467,7 +467,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (fxq == 41)
+            else if (_currentFrame == 41)
             {
                 if ((lngRptID > 200) & (lngRptID < 300))
                 {
@@ -478,7 +478,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (fxq == 5)
+            else if (_currentFrame == 5)
             {
                 if (RevokeMode == 1)
                 {
@@ -492,7 +492,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (fxq == 6)
+            else if (_currentFrame == 6)
             {
                 if (RevokeMode == 1)
                 {
@@ -506,7 +506,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (fxq == 7)
+            else if (_currentFrame == 7)
             {
                 if ((lngRptID > 200) & (lngRptID < 300))
                 {
@@ -517,7 +517,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (fxq == 4)
+            else if (_currentFrame == 4)
             {
                 if (RevokeMode == 0)
                 {
@@ -554,18 +554,18 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         {
             short lngRptID = 0;
 
-            if (fxq > 0)
+            if (_currentFrame > 0)
             {
                 string argElmStr11 = REPORT_ID;
                 lngRptID = Conversions.ToShort(Strings.Replace(argElmStr11, "Report", "", 1, -1, CompareMethod.Binary));
             }
 
-            if (fxq == 11)
+            if (_currentFrame == 11)
             {
                 lblBanner.Text = "Step 1 of 7: Select Report";
                 SelectLabel.Text = "This window shows the list of Built-in reports available for the selected Built-in report category. Select any Report to proceed.";
             }
-            else if (fxq == 51) // server(s)/Scan Profile(s) for Users & Groups
+            else if (_currentFrame == 51) // server(s)/Scan Profile(s) for Users & Groups
             {
                 if ((lngRptID > 200) & (lngRptID < 300))
                 {
@@ -581,7 +581,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (fxq == 3) // select user/group account(s)
+            else if (_currentFrame == 3) // select user/group account(s)
             {
                 if ((lngRptID > 200) & (lngRptID < 300))
                 {
@@ -597,7 +597,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (fxq == 1) // select shared folder(s) / file
+            else if (_currentFrame == 1) // select shared folder(s) / file
             {
                 if ((lngRptID > 200) & (lngRptID < 300))
                 {
@@ -608,7 +608,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (fxq == 44) // select shared folder(s)/files
+            else if (_currentFrame == 44) // select shared folder(s)/files
             {
                 if ((lngRptID > 200) & (lngRptID < 300))
                 {
@@ -619,7 +619,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (fxq == 2)
+            else if (_currentFrame == 2)
             {
                 if ((lngRptID > 200) & (lngRptID < 300))
                 {
@@ -630,7 +630,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (fxq == 41)
+            else if (_currentFrame == 41)
             {
                 if ((lngRptID > 200) & (lngRptID < 300))
                 {
@@ -641,7 +641,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (fxq == 4)
+            else if (_currentFrame == 4)
             {
                 if ((lngRptID > 200) & (lngRptID < 300))
                 {
@@ -652,7 +652,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (fxq == 7)
+            else if (_currentFrame == 7)
             {
                 if ((lngRptID > 200) & (lngRptID < 300))
                 {
@@ -666,16 +666,16 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         }
 
         /// <summary>
-        /// This parses fyr.ReportKey, not REPORT_ID, and only when fxq &gt; 1. On step 1 the ID
+        /// This parses _permissionManagerInfo.ReportKey, not REPORT_ID, and only when _currentFrame &gt; 1. On step 1 the ID
         /// stays 0, and only the step-1 text can appear.
         /// </summary>
         private void SetMultilingualText()
         {
             short lngRptID = 0;
 
-            if (fxq > 1)
+            if (_currentFrame > 1)
             {
-                string argElmStr11 = fyr.ReportKey;
+                string argElmStr11 = _permissionManagerInfo.ReportKey;
                 lngRptID = Conversions.ToShort(Strings.Replace(argElmStr11, "Report", "", 1, -1, CompareMethod.Binary));
             }
 
@@ -684,12 +684,12 @@ namespace NTFSSECURITYMANAGEMENTSUITE
             lblBanner.Text = "";
             SelectLabel.Text = "";
 
-            if (fxq == 1)
+            if (_currentFrame == 1)
             {
                 lblBanner.Text = ":  Select Report";
                 SelectLabel.Text = "This window shows the list of Built-in reports available for the selected Built-in report category. Select any Report to proceed.";
             }
-            else if (fxq == 2) // server(s) for users & groups
+            else if (_currentFrame == 2) // server(s) for users & groups
             {
                 if ((lngRptID > 200) & (lngRptID < 300))
                 {
@@ -705,7 +705,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (fxq == 3) // select user/group account(s)
+            else if (_currentFrame == 3) // select user/group account(s)
             {
                 if ((lngRptID > 200) & (lngRptID < 300))
                 {
@@ -721,7 +721,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (fxq == 4) // select server(s) for Shared Folders-list
+            else if (_currentFrame == 4) // select server(s) for Shared Folders-list
             {
                 if ((lngRptID > 200) & (lngRptID < 300))
                 {
@@ -732,7 +732,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                     }
                 }
             }
-            else if (fxq == 5) // select shared folder(s)
+            else if (_currentFrame == 5) // select shared folder(s)
             {
                 if ((lngRptID > 200) & (lngRptID < 300))
                 {
@@ -801,7 +801,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 
         /// <summary>
         /// Handles Next. It validates the current step and returns early with a message on failure,
-        /// leaving fxq unchanged. It advances only when the current step passes.
+        /// leaving _currentFrame unchanged. It advances only when the current step passes.
         /// </summary>
         private void cmdCancel_Click(object eventSender, EventArgs eventArgs)
         {
@@ -814,7 +814,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                 // press.
                 CheckExistingFolderOptions.RemoveAll();
 
-                if (fxq == 1)
+                if (_currentFrame == 1)
                 {
                     // Step 1 needs either "revoke selected" or "revoke all" to be checked.
                     if (!(RevokeSelectradiobtn.Checked | RevokeAllRadioBtn.Checked))
@@ -823,7 +823,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                         return;
                     }
                 }
-                else if (fxq == 2)
+                else if (_currentFrame == 2)
                 {
                     if (lvwFolders.Items.Count == 0)
                     {
@@ -831,7 +831,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                         return;
                     }
                 }
-                else if (fxq == 3)
+                else if (_currentFrame == 3)
                 {
                     // Account checks apply only when revoking selected entries. "Revoke all"
                     // passes step 3 with no accounts.
@@ -866,7 +866,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                         }
                     }
                 }
-                else if (fxq == 4)
+                else if (_currentFrame == 4)
                 {
                     if (MultipleRadioBtn.Checked | SingleRadioBtn.Checked)
                     {
@@ -911,7 +911,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                         return;
                     }
                 }
-                else if (fxq == 6)
+                else if (_currentFrame == 6)
                 {
                     // The template name is optional and is checked only when it is not blank. The
                     // check is skipped when a saved search is loaded.
@@ -938,11 +938,11 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                 }
                 else
                 {
-                    if (fxq < fxp)
+                    if (_currentFrame < _finalFrame)
                     {
-                        // fxq is capped at fxp. Later presses on the last step redraw that step
+                        // _currentFrame is capped at _finalFrame. Later presses on the last step redraw that step
                         // without moving forward.
-                        fxq = Conversions.ToShort(fxq + 1);
+                        _currentFrame = Conversions.ToShort(_currentFrame + 1);
                     }
                     // Back becomes available once any step has been passed.
                     cmdOK.Enabled = true;
@@ -963,7 +963,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         /// </summary>
         private void cmdClose_Click(Object sender, EventArgs e)
         {
-            fyr.IsDialogCancelled = true;
+            _permissionManagerInfo.IsDialogCancelled = true;
             Close();
         }
 
