@@ -145,12 +145,12 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         {
             get
             {
-                return elk;
+                return _SelectedDC;
             }
 
             set
             {
-                elk = value;
+                _SelectedDC = value;
             }
         }
 
@@ -158,12 +158,12 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         {
             get
             {
-                return ell;
+                return _SelectedWk;
             }
 
             set
             {
-                ell = value;
+                _SelectedWk = value;
             }
         }
 
@@ -171,12 +171,12 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         {
             get
             {
-                return elm;
+                return _SelectedServerUserEnumMode;
             }
 
             set
             {
-                elm = value;
+                _SelectedServerUserEnumMode = value;
             }
         }
 
@@ -197,12 +197,12 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         {
             get
             {
-                return elh;
+                return _IsUser;
             }
 
             set
             {
-                elh = value;
+                _IsUser = value;
             }
         }
 
@@ -236,12 +236,12 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         {
             get
             {
-                return ele;
+                return _ApplyPermissionList;
             }
 
             set
             {
-                ele = value;
+                _ApplyPermissionList = value;
             }
         }
 
@@ -249,12 +249,12 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         {
             get
             {
-                return elf;
+                return _BasicPermissions;
             }
 
             set
             {
-                elf = value;
+                _BasicPermissions = value;
             }
         }
 
@@ -275,12 +275,12 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         {
             get
             {
-                return elg;
+                return _AdvancedPermissions;
             }
 
             set
             {
-                elg = value;
+                _AdvancedPermissions = value;
             }
         }
 
@@ -314,12 +314,12 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         {
             get
             {
-                return eli;
+                return _TempReportName;
             }
 
             set
             {
-                eli = value;
+                _TempReportName = value;
             }
         }
 
@@ -337,13 +337,13 @@ namespace NTFSSECURITYMANAGEMENTSUITE
             get
             {
                 bool IsInputFromActionPaneRet = default;
-                IsInputFromActionPaneRet = ekw;
+                IsInputFromActionPaneRet = _IsInputFromActionPane;
                 return IsInputFromActionPaneRet;
             }
 
             set
             {
-                ekw = value;
+                _IsInputFromActionPane = value;
             }
         }
 
@@ -351,12 +351,12 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         {
             get
             {
-                return ela;
+                return _IsInputFromProgram;
             }
 
             set
             {
-                ela = Conversions.ToBoolean(value);
+                _IsInputFromProgram = Conversions.ToBoolean(value);
             }
         }
 
@@ -364,12 +364,12 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         {
             get
             {
-                return elj;
+                return _Statusbarmsg;
             }
 
             set
             {
-                elj = value;
+                _Statusbarmsg = value;
             }
         }
 

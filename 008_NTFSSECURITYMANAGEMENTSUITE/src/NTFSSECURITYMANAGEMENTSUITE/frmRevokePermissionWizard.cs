@@ -18,20 +18,20 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 
         public bool IncludeLevels
         {
-            get { return fzj; }
-            set { fzj = value; }
+            get { return _IncludeLevels; }
+            set { _IncludeLevels = value; }
         }
 
         public bool ApplyonNlevel
         {
-            get { return fzk; }
-            set { fzk = value; }
+            get { return _ApplyonNlevel; }
+            set { _ApplyonNlevel = value; }
         }
 
         public bool ApplyUptoNlevel
         {
-            get { return fzl; }
-            set { fzl = value; }
+            get { return _ApplyUptoNlevel; }
+            set { _ApplyUptoNlevel = value; }
         }
 
         public bool ApplyafterNlevel
@@ -60,19 +60,19 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 
         public Dictionary<string, string> SelectedDC
         {
-            get { return fze; }
-            set { fze = value; }
+            get { return _SelectedDC; }
+            set { _SelectedDC = value; }
         }
         public Dictionary<string, string> SelectedWk
         {
-            get { return fzf; }
-            set { fzf = value; }
+            get { return _SelectedWk; }
+            set { _SelectedWk = value; }
         }
 
         public Dictionary<int, string> SelectedServerUserEnumMode
         {
-            get { return fzg; }
-            set { fzg = value; }
+            get { return _SelectedServerUserEnumMode; }
+            set { _SelectedServerUserEnumMode = value; }
         }
 
         public Dictionary<int, string> SelectedUserEnumMode
@@ -83,8 +83,8 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 
         public bool IsUser
         {
-            get { return fzb; }
-            set { fzb = value; }
+            get { return _IsUser; }
+            set { _IsUser = value; }
         }
 
         public bool IsLocalGroup
@@ -101,14 +101,14 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 
         public List<string> ApplyPermissionList
         {
-            get { return fyy; }
-            set { fyy = value; }
+            get { return _ApplyPermissionList; }
+            set { _ApplyPermissionList = value; }
         }
 
         public List<string> BasicPermissions
         {
-            get { return fyz; }
-            set { fyz = value; }
+            get { return _BasicPermissions; }
+            set { _BasicPermissions = value; }
         }
 
         public List<string> CommonPermissions
@@ -119,8 +119,8 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 
         public List<string> AdvancedPermissions
         {
-            get { return fza; }
-            set { fza = value; }
+            get { return _AdvancedPermissions; }
+            set { _AdvancedPermissions = value; }
         }
 
         public string SearchReportName
@@ -137,8 +137,8 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 
         public string TempReportName
         {
-            get { return fzc; }
-            set { fzc = value; }
+            get { return _TempReportName; }
+            set { _TempReportName = value; }
         }
 
         /// <summary>
@@ -152,8 +152,8 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 
         public bool IsInputFromActionPane
         {
-            get { return fyp; }
-            set { fyp = value; }
+            get { return _IsInputFromActionPane; }
+            set { _IsInputFromActionPane = value; }
         }
 
         /// <summary>
@@ -162,14 +162,14 @@ namespace NTFSSECURITYMANAGEMENTSUITE
         /// </summary>
         public object IsInputFromProgram
         {
-            get { return fyt; }
-            set { fyt = Conversions.ToBoolean(value); }
+            get { return _IsInputFromProgram; }
+            set { _IsInputFromProgram = Conversions.ToBoolean(value); }
         }
                 
         public string Statusbarmsg
         {
-            get { return fzd; }
-            set { fzd = value; }
+            get { return _Statusbarmsg; }
+            set { _Statusbarmsg = value; }
         }
 
         public List<string> SearchStartStringlist
