@@ -209,11 +209,11 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 							cmdCancel.Enabled = false;
 							string strReportId = REPORT_ID;
 							System.Windows.Forms.ListView folderList = lvwFolders;
-							System.Windows.Forms.TreeView permissionTree = hhq;
+							System.Windows.Forms.TreeView permissionTree = tvwPermList;
 							FillInAdvanceSearchOptions(ref strReportId, ref folderList, ref permissionTree, strSearchName);
 							// The tree comes back as a plain TreeView through the ref parameter
 							// and is cast back to the field's type.
-							hhq = (Treeviewandcheckbox)permissionTree;
+							tvwPermList = (Treeviewandcheckbox)permissionTree;
 							lvwFolders = folderList;
 						}
 						else
@@ -237,8 +237,8 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					pnlFolders.BringToFront();
 					pnlAccountsSelection.Visible = false;
 					pnlPermissions.Visible = false;
-					hgv.Visible = false;
-					hgi.Visible = false;
+					pnlRules.Visible = false;
+					pnlSaveTemplate.Visible = false;
 					pnlSummary.Visible = false;
 					if (ReportItem > 200 & ReportItem < 300)
 					{
@@ -261,8 +261,8 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					pnlAccountsSelection.Visible = true;
 					pnlFolders.Visible = false;
 					pnlPermissions.Visible = false;
-					hgv.Visible = false;
-					hgi.Visible = false;
+					pnlRules.Visible = false;
+					pnlSaveTemplate.Visible = false;
 					pnlSummary.Visible = false;
 					pnlAccountsSelection.BringToFront();
 
@@ -273,33 +273,33 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					pnlPermissions.Visible = true;
 					pnlFolders.Visible = false;
 					pnlAccountsSelection.Visible = false;
-					hgv.Visible = false;
-					hgi.Visible = false;
+					pnlRules.Visible = false;
+					pnlSaveTemplate.Visible = false;
 					pnlSummary.Visible = false;
 					pnlPermissions.BringToFront();
-					hhq.ExpandAll();
+					tvwPermList.ExpandAll();
 					// Selecting Nodes[0] requires the permission tree to have at least one node.
-					hhq.SelectedNode = hhq.Nodes[0];
+					tvwPermList.SelectedNode = tvwPermList.Nodes[0];
 				}
 				else if (_currentStep == 4)
 				{
 					pnlFolders.Visible = false;
 					pnlAccountsSelection.Visible = false;
 					pnlPermissions.Visible = false;
-					hgi.Visible = false;
+					pnlSaveTemplate.Visible = false;
 					pnlSummary.Visible = false;
-					hgv.Visible = true;
-					hgv.BringToFront();
+					pnlRules.Visible = true;
+					pnlRules.BringToFront();
 				}
 				else if (_currentStep == 5)
 				{
-					hgi.Visible = true;
+					pnlSaveTemplate.Visible = true;
 					pnlFolders.Visible = false;
 					pnlAccountsSelection.Visible = false;
 					pnlPermissions.Visible = false;
-					hgv.Visible = false;
+					pnlRules.Visible = false;
 					pnlSummary.Visible = false;
-					hgi.BringToFront();
+					pnlSaveTemplate.BringToFront();
 				}
 				else if (_currentStep == 6)
 				{
@@ -311,8 +311,8 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					pnlFolders.Visible = false;
 					pnlAccountsSelection.Visible = false;
 					pnlPermissions.Visible = false;
-					hgv.Visible = false;
-					hgi.Visible = false;
+					pnlRules.Visible = false;
+					pnlSaveTemplate.Visible = false;
 					pnlSummary.BringToFront();
 				}
 
