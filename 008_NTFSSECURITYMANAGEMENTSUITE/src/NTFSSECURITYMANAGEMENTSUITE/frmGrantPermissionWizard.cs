@@ -189,7 +189,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 
 				if (ReportItem > 200 & ReportItem < 300)
 				{
-					string strSearchName = hgk.Text.Trim();
+					string strSearchName = txtName.Text.Trim();
 
 					// Both Finish checks depend on cmdCancel.Text, which is set to "&Finish" at
 					// the end of this method once _currentStep reaches _finalStep.
@@ -399,11 +399,11 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				NtfsSecurityReports.ReportHelpers.MakeBold(Environment.NewLine, rtbSummary);
 				NtfsSecurityReports.ReportHelpers.MakeBold("Access Control Type:" + Environment.NewLine, rtbSummary);
 				// If neither option is checked, the header is written with no value under it.
-				if (hhe.Checked)
+				if (chkAllow.Checked)
 				{
 					NtfsSecurityReports.ReportHelpers.MakeNormal("Allow" + Environment.NewLine, rtbSummary);
 				}
-				else if (hhd.Checked)
+				else if (chkDeny.Checked)
 				{
 					NtfsSecurityReports.ReportHelpers.MakeNormal("Deny" + Environment.NewLine, rtbSummary);
 				}
@@ -434,7 +434,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				{
 					NtfsSecurityReports.ReportHelpers.MakeNormal("2." + Microsoft.VisualBasic.Strings.Space(1) + "Replace all the child object existing permissions with the inheritable permissions from this object " + Environment.NewLine, rtbSummary);
 				}
-				if (hhs.Checked)
+				if (chkNonInheritedToo.Checked)
 				{
 					NtfsSecurityReports.ReportHelpers.MakeNormal("2." + Microsoft.VisualBasic.Strings.Space(1) + "Also apply the above to subfolders and files that do not have inheritance set (non-inherited folders and files)" + Environment.NewLine, rtbSummary);
 				}
