@@ -351,12 +351,12 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				// it needs at least one folder; with none it throws and the handler logs it.
 				if (lvwFolders.Items.Count > 1)
 				{
-					// The field ekk is used as the loop counter, so its value changes as a side
+					// The field _folderIndex is used as the loop counter, so its value changes as a side
 					// effect.
-					for (ekk = 0; ekk <= lvwFolders.Items.Count - 1; ekk++)
+					for (_folderIndex = 0; _folderIndex <= lvwFolders.Items.Count - 1; _folderIndex++)
 					{
-						Str_Value = lvwFolders.Items[ekk].Text;
-						NtfsSecurityReports.ReportHelpers.MakeNormal(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(ekk + 1) + "." + Microsoft.VisualBasic.Strings.Space(1) + Str_Value + Environment.NewLine, rtbSummary);
+						Str_Value = lvwFolders.Items[_folderIndex].Text;
+						NtfsSecurityReports.ReportHelpers.MakeNormal(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(_folderIndex + 1) + "." + Microsoft.VisualBasic.Strings.Space(1) + Str_Value + Environment.NewLine, rtbSummary);
 
 					}
 				}
@@ -371,8 +371,8 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				foreach (ListViewItem item in lvwSelectedAccounts.Items)
 				{
 					objitem = item;
-					ekl = objitem.Text.Trim();
-					NtfsSecurityReports.ReportHelpers.MakeNormal(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(i) + "." + Microsoft.VisualBasic.Strings.Space(1) + ekl + Environment.NewLine, rtbSummary);
+					_accountName = objitem.Text.Trim();
+					NtfsSecurityReports.ReportHelpers.MakeNormal(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(i) + "." + Microsoft.VisualBasic.Strings.Space(1) + _accountName + Environment.NewLine, rtbSummary);
 					i++;
 				}
 				if (ApplyPermissionList.Count > 0)
