@@ -489,9 +489,9 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				
 				
 				// The captions have "&" removed so the stored text contains no access-key markers.
-				if (hql.Checked) // for all accounts
+				if (rdbAll.Checked) // for all accounts
 				{
-					Permissions.Add(hql.Text.Replace("&", ""));
+					Permissions.Add(rdbAll.Text.Replace("&", ""));
 				}
 				else
 				{
@@ -506,9 +506,9 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					{
 						Permissions.Add(radAllAccounts.Text.Replace("&", ""));
 					}
-					else if(hra.Checked)
+					else if(optOrphanedSIDRemoval.Checked)
 					{
-						Permissions.Add(hra.Text.Replace("&", ""));
+						Permissions.Add(optOrphanedSIDRemoval.Text.Replace("&", ""));
 					}
 					else
 					{
@@ -525,14 +525,14 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					}
 				}
 				
-				if (hqn.Checked)
+				if (chkExactPermissionMatch.Checked)
 				{
-					Permissions.Add(hqn.Text.Replace("&", ""));
+					Permissions.Add(chkExactPermissionMatch.Text.Replace("&", ""));
 				}
 				
-				if (hqw.Checked)
+				if (chkIncludeSubFolder.Checked)
 				{
-					Permissions.Add(hqw.Text.Replace("&", ""));
+					Permissions.Add(chkIncludeSubFolder.Text.Replace("&", ""));
 				}
 				
 				
@@ -550,17 +550,17 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				_permissionManagerInfo.SearchReportName = strReportName;
 				// Each IIf turns a check state into a plain bool. ExactMatch, ApplySubDirs and
 				// ApplySubFiles read CheckState, so an Indeterminate box counts as false.
-				_permissionManagerInfo.RemoveAllAccount = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(hql.Checked, true, false));
+				_permissionManagerInfo.RemoveAllAccount = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(rdbAll.Checked, true, false));
 				_permissionManagerInfo.RemoveSelectedAccount = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(rdbSpecific.Checked, true, false));
 				_permissionManagerInfo.RemoveoptionAllAccount = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(radAllAccounts.Checked, true, false));
 				_permissionManagerInfo.RemoveoptionselectedAccount = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(radselectedAccounts.Checked, true, false));
 				_permissionManagerInfo.RemoveallPermissionsEntry = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(chkAllPermission.Checked, true, false));
 				_permissionManagerInfo.RemoveselectedPermissionsEntry = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(chkAppyDACL.Checked, true, false));
 				
-				_permissionManagerInfo.ExactMatch = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(hqn.CheckState == System.Windows.Forms.CheckState.Checked, true, false));
-				_permissionManagerInfo.ApplySubDirs = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(hqw.CheckState == System.Windows.Forms.CheckState.Checked, true, false));
-				_permissionManagerInfo.ApplySubFiles = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(hqx.CheckState == System.Windows.Forms.CheckState.Checked, true, false));
-				_permissionManagerInfo.RemoveOrphanedAccount = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(hra.Checked, true, false));
+				_permissionManagerInfo.ExactMatch = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(chkExactPermissionMatch.CheckState == System.Windows.Forms.CheckState.Checked, true, false));
+				_permissionManagerInfo.ApplySubDirs = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(chkIncludeSubFolder.CheckState == System.Windows.Forms.CheckState.Checked, true, false));
+				_permissionManagerInfo.ApplySubFiles = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(chkIncludeFiles.CheckState == System.Windows.Forms.CheckState.Checked, true, false));
+				_permissionManagerInfo.RemoveOrphanedAccount = Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(optOrphanedSIDRemoval.Checked, true, false));
 				_permissionManagerInfo.OrphanedSID = SelectedOrphanedSID;
 				
 				// SelectedAccounts is assigned only in selected-account mode. In the other mode
@@ -628,9 +628,9 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					Permissions.Add("Apply after " + _permissionManagerInfo.Subfolderlevel.ToString() + _permissionManagerInfo.RevokeSuffix + " level(s) of sub-folder(s) in the shared folder");
 				}
 				
-				if (hqx.Checked)
+				if (chkIncludeFiles.Checked)
 				{
-					Permissions.Add(hqx.Text.Replace("&", ""));
+					Permissions.Add(chkIncludeFiles.Text.Replace("&", ""));
 				}
 				
 				_permissionManagerInfo.SelectedOptions = Permissions;
