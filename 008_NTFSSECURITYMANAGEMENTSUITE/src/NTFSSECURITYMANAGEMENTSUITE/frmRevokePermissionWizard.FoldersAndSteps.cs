@@ -178,7 +178,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				// for revoke a report is generated
 				lRes = 255;
 				
-				sDynamicathourizationReportname = hqa.Text.Trim();
+				sDynamicathourizationReportname = txtTemplateName.Text.Trim();
 				// determine the handler to be invoked
 				if (lRes > 200 & lRes < 300)
 				{
@@ -223,9 +223,9 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 							frmRevokePermissionWizard objForm = this;
 							string sReportId = REPORT_ID;
 							System.Windows.Forms.ListView objFolderList = lvwFolders;
-							System.Windows.Forms.TreeView objTree = hqs;
+							System.Windows.Forms.TreeView objTree = AdvanceSettingsViewOptionsTree;
 							objForm.PrepareFolderPermissionsReport(ref sReportId, ref objFolderList, ref objTree, sDynamicathourizationReportname);
-							hqs = (Treeviewandcheckbox)objTree;
+							AdvanceSettingsViewOptionsTree = (Treeviewandcheckbox)objTree;
 							lvwFolders = objFolderList;
 							DialogResult = System.Windows.Forms.DialogResult.Yes;
 							Close();
@@ -278,7 +278,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					pnlFolders.Visible = false;
 					pnlAccountsSelection.Visible = false;
 					pnlPermissions.Visible = false;
-					hpy.Visible = false;
+					pnlSaveTemplate.Visible = false;
 					pnlSummary.Visible = false;
 					pnlRevokeOptions.BringToFront();
 					ZXfcp.Visible = false;
@@ -290,7 +290,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					pnlRevokeOptions.Visible = false;
 					pnlAccountsSelection.Visible = false;
 					pnlPermissions.Visible = false;
-					hpy.Visible = false;
+					pnlSaveTemplate.Visible = false;
 					pnlSummary.Visible = false;
 					pnlFolders.BringToFront();
 					ZXfcp.Visible = false;
@@ -304,7 +304,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 						pnlRevokeOptions.Visible = false;
 						pnlFolders.Visible = false;
 						pnlPermissions.Visible = false;
-						hpy.Visible = false;
+						pnlSaveTemplate.Visible = false;
 						pnlSummary.Visible = false;
 						pnlAccountsSelection.BringToFront();
 						
@@ -325,7 +325,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 							pnlFolders.Visible = false;
 							pnlAccountsSelection.Visible = false;
 							pnlPermissions.Visible = false;
-							hpy.Visible = false;
+							pnlSaveTemplate.Visible = false;
 							pnlSummary.BringToFront();
 							
 							ZXfcp.Visible = true;
@@ -343,14 +343,14 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 						pnlRevokeOptions.Visible = false;
 						pnlFolders.Visible = false;
 						pnlAccountsSelection.Visible = false;
-						hpy.Visible = false;
+						pnlSaveTemplate.Visible = false;
 						pnlSummary.Visible = false;
 						pnlPermissions.BringToFront();
 						
-						hqs.ExpandAll();
+						AdvanceSettingsViewOptionsTree.ExpandAll();
 						// Selecting the first node requires the tree to have at least one node. An
 						// empty tree throws here, and the exception is logged.
-						hqs.SelectedNode = hqs.Nodes[0];
+						AdvanceSettingsViewOptionsTree.SelectedNode = AdvanceSettingsViewOptionsTree.Nodes[0];
 						
 						ZXfcp.Visible = false;
 						LR5v1.Visible = false;
@@ -361,13 +361,13 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 						{
 							ZXfcp.Visible = false;
 							LR5v1.Visible = false;
-							hpy.Visible = true;
+							pnlSaveTemplate.Visible = true;
 							pnlRevokeOptions.Visible = false;
 							pnlFolders.Visible = false;
 							pnlAccountsSelection.Visible = false;
 							pnlPermissions.Visible = false;
 							pnlSummary.Visible = false;
-							hpy.BringToFront();
+							pnlSaveTemplate.BringToFront();
 							// In RevokeMode 0 this page is treated as the last one, so the Finish
 							// and Close captions are applied below.
 							_currentFrame = _finalFrame;
@@ -391,7 +391,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 						pnlFolders.Visible = false;
 						pnlAccountsSelection.Visible = false;
 						pnlPermissions.Visible = false;
-						hpy.Visible = false;
+						pnlSaveTemplate.Visible = false;
 						pnlSummary.BringToFront();
 					}
 					
@@ -401,8 +401,8 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					// Avoid pressing finish again
 					ZXfcp.Visible = false;
 					LR5v1.Visible = false;
-					hpy.Visible = true;
-					hpy.BringToFront();
+					pnlSaveTemplate.Visible = true;
+					pnlSaveTemplate.BringToFront();
 				}
 				// enable the finish button on the last frame
 				if (_currentFrame == _finalFrame)
