@@ -108,7 +108,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					{
 						frmRevokePermissionWizard objForm = this;
 						objFolderList = lvwFolders;
-						objForm.gac(ref objFolderList, ref sFolderPath, ref ListSourceServerNames, sDomainKey, ref blnResult);
+						objForm.UpdateFolderList(ref objFolderList, ref sFolderPath, ref ListSourceServerNames, sDomainKey, ref blnResult);
 						lvwFolders = objFolderList;
 						blnAdded = true;
 					}
@@ -123,7 +123,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					{
 						frmRevokePermissionWizard objForm = this;
 						objFolderList = lvwFolders;
-						objForm.gac(ref objFolderList, ref sFolderPath, ref ListSourceServerNames, "", ref blnResult);
+						objForm.UpdateFolderList(ref objFolderList, ref sFolderPath, ref ListSourceServerNames, "", ref blnResult);
 						lvwFolders = objFolderList;
 						blnAdded = true;
 					}
@@ -319,7 +319,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 						{
 							
 							CollectSelectedPermissions();
-							gcv();
+							LoadSummary();
 							pnlSummary.Visible = true;
 							pnlRevokeOptions.Visible = false;
 							pnlFolders.Visible = false;
@@ -382,7 +382,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					{
 						CollectSelectedPermissions();
 						
-						gcv();
+						LoadSummary();
 						
 						ZXfcp.Visible = true;
 						LR5v1.Visible = true;
