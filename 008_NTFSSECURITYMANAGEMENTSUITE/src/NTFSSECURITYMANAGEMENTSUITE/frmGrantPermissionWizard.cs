@@ -563,7 +563,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 		}
 
 		/// <summary>
-		/// Each entry is either "host" or "account\host". Domain credentials are gathered for every
+		/// Each entry is either "host" or "domain\host". Domain credentials are gathered for every
 		/// host before folder collection starts.
 		/// </summary>
 		private void EnumerateFoldersFromMultipleNodes(System.Collections.Generic.List<string> FoldersCollection)
@@ -597,24 +597,24 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 						computerName = Host;
 						if (Microsoft.VisualBasic.Strings.InStr(Host, @"\", Microsoft.VisualBasic.CompareMethod.Binary) != 0)
 						{
-							// Splits at the first backslash. For example, "ACCT\PC1" gives Host
-							// "PC1" and userAccount "ACCT". With no backslash, userAccount stays
+							// Splits at the first backslash. For example, "CORP\PC1" gives Host
+							// "PC1" and domainName "CORP". With no backslash, domainName stays
 							// empty.
 							Host = Microsoft.VisualBasic.Strings.Mid(Host, Microsoft.VisualBasic.Strings.InStr(Host, @"\", Microsoft.VisualBasic.CompareMethod.Binary) + 1);
 
 						}
 						userList[index] = Host;
 
-						string userAccount = string.Empty;
+						string domainName = string.Empty;
 						if (Microsoft.VisualBasic.Strings.InStr(computerName, @"\", Microsoft.VisualBasic.CompareMethod.Binary) != 0)
 						{
-							userAccount = Microsoft.VisualBasic.Strings.Mid(computerName, 1, Microsoft.VisualBasic.Strings.InStr(computerName, @"\", Microsoft.VisualBasic.CompareMethod.Binary) - 1);
+							domainName = Microsoft.VisualBasic.Strings.Mid(computerName, 1, Microsoft.VisualBasic.Strings.InStr(computerName, @"\", Microsoft.VisualBasic.CompareMethod.Binary) - 1);
 						}
 
 						udtDomainInfo = new DomainUserNameandPasswordInfo();
 						// Returns the credential entry for this host. DomainInfoList keeps the
 						// same order as FoldersCollection.
-						udtDomainInfo = ReportHelpers.GetComputerDomainNameUserNamePasswordList(Host, Handle.ToInt32(), userAccount);
+						udtDomainInfo = ReportHelpers.GetComputerDomainNameUserNamePasswordList(Host, Handle.ToInt32(), domainName);
 						DomainInfoList.Add(udtDomainInfo);
 					}
 					// The enumerator's tables are checked for the active backend only after all
