@@ -593,8 +593,8 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 						string Host = string.Empty;
 
 						Host = FoldersCollection[index].ToString();
-						string computerName;
-						computerName = Host;
+						string hostEntry;
+						hostEntry = Host;
 						if (Microsoft.VisualBasic.Strings.InStr(Host, @"\", Microsoft.VisualBasic.CompareMethod.Binary) != 0)
 						{
 							// Splits at the first backslash. For example, "CORP\PC1" gives Host
@@ -606,9 +606,9 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 						userList[index] = Host;
 
 						string domainName = string.Empty;
-						if (Microsoft.VisualBasic.Strings.InStr(computerName, @"\", Microsoft.VisualBasic.CompareMethod.Binary) != 0)
+						if (Microsoft.VisualBasic.Strings.InStr(hostEntry, @"\", Microsoft.VisualBasic.CompareMethod.Binary) != 0)
 						{
-							domainName = Microsoft.VisualBasic.Strings.Mid(computerName, 1, Microsoft.VisualBasic.Strings.InStr(computerName, @"\", Microsoft.VisualBasic.CompareMethod.Binary) - 1);
+							domainName = Microsoft.VisualBasic.Strings.Mid(hostEntry, 1, Microsoft.VisualBasic.Strings.InStr(hostEntry, @"\", Microsoft.VisualBasic.CompareMethod.Binary) - 1);
 						}
 
 						udtDomainInfo = new DomainUserNameandPasswordInfo();
