@@ -774,33 +774,33 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				
 				{
 					int iCounter;
-					string struser, strDomainName;
+					string strDomainName, strHostName;
 					NTFSSecurityManagementSuiteCommon.DomainUserNameandPasswordInfo fobjDomainUserNamePassword;
-					string strLocalComputer;
+					string strHostEntry;
 					int ForEndVariable = checked(lsHostList.Count - 1);
 					for (iCounter = 0; iCounter <= ForEndVariable; iCounter++)
 					{
-						strDomainName = string.Empty;
-						strDomainName = lsHostList[iCounter].ToString();
-						strLocalComputer = string.Empty;
-						strLocalComputer = strDomainName;
+						strHostName = string.Empty;
+						strHostName = lsHostList[iCounter].ToString();
+						strHostEntry = string.Empty;
+						strHostEntry = strHostName;
 						// An entry of the form "DOMAIN\host" is split in two. The host part goes
 						// into the name array, and the part before the backslash is passed to the
-						// credential lookup as struser. An entry without a backslash is used
-						// whole, with an empty struser.
-						if (Microsoft.VisualBasic.Strings.InStr(strDomainName, "\\", Microsoft.VisualBasic.CompareMethod.Binary) != 0)
+						// credential lookup as strDomainName. An entry without a backslash is used
+						// whole, with an empty strDomainName.
+						if (Microsoft.VisualBasic.Strings.InStr(strHostName, "\\", Microsoft.VisualBasic.CompareMethod.Binary) != 0)
 						{
-							strDomainName = Microsoft.VisualBasic.Strings.Mid(strDomainName, checked(Microsoft.VisualBasic.Strings.InStr(strDomainName, "\\", Microsoft.VisualBasic.CompareMethod.Binary) + 1));
+							strHostName = Microsoft.VisualBasic.Strings.Mid(strHostName, checked(Microsoft.VisualBasic.Strings.InStr(strHostName, "\\", Microsoft.VisualBasic.CompareMethod.Binary) + 1));
 						}
-						sComputerNames[iCounter] = strDomainName;
-						struser = string.Empty;
-						if (Microsoft.VisualBasic.Strings.InStr(strLocalComputer, "\\", Microsoft.VisualBasic.CompareMethod.Binary) != 0)
+						sComputerNames[iCounter] = strHostName;
+						strDomainName = string.Empty;
+						if (Microsoft.VisualBasic.Strings.InStr(strHostEntry, "\\", Microsoft.VisualBasic.CompareMethod.Binary) != 0)
 						{
-							struser = Microsoft.VisualBasic.Strings.Mid(strLocalComputer, 1, checked(Microsoft.VisualBasic.Strings.InStr(strLocalComputer, "\\", Microsoft.VisualBasic.CompareMethod.Binary) - 1));
+							strDomainName = Microsoft.VisualBasic.Strings.Mid(strHostEntry, 1, checked(Microsoft.VisualBasic.Strings.InStr(strHostEntry, "\\", Microsoft.VisualBasic.CompareMethod.Binary) - 1));
 						}
 						// username and password are read from the recordset
 						fobjDomainUserNamePassword = new NTFSSecurityManagementSuiteCommon.DomainUserNameandPasswordInfo();
-						fobjDomainUserNamePassword = NtfsSecurityReports.ReportHelpers.GetComputerDomainNameUserNamePasswordList(strDomainName, this.Handle.ToInt32(), struser);
+						fobjDomainUserNamePassword = NtfsSecurityReports.ReportHelpers.GetComputerDomainNameUserNamePasswordList(strHostName, this.Handle.ToInt32(), strDomainName);
 						lstDomainUserNamePassword.Add(fobjDomainUserNamePassword);
 					}
 				}
