@@ -25,134 +25,134 @@ Partial Module ReportHelpers
         Dim ConMGR As String
         Dim DomainName As String
         Dim ARKObject As Object
-        Dim gid As NTFSAuditorManager.DataHandler = GObj_DataHandler
+        Dim objDataHandler As NTFSAuditorManager.DataHandler = GObj_DataHandler
         ' Without a report form or an active MDI child there is no tree or grid to work with.
-        If gid.GFrm Is Nothing Then Exit Sub
+        If objDataHandler.GFrm Is Nothing Then Exit Sub
         If My.Forms.MainForm.ActiveMdiChild Is Nothing Then Exit Sub
-        Dim gfrg As Integer
+        Dim intFormHandle As Integer
         ' The old columns are removed first so that a stale report is not shown while data loads.
-        gid.GFrm.Grd1.ColumnCount = 0
-        gid.GFrm.Grd1.Refresh()
-        gfrg = gid.GFrm.Handle.ToInt32
+        objDataHandler.GFrm.Grd1.ColumnCount = 0
+        objDataHandler.GFrm.Grd1.Refresh()
+        intFormHandle = objDataHandler.GFrm.Handle.ToInt32
         ' The stored-data check runs only when no dialog was requested and the tab is one of these
         ' five. For a tree node with an error icon it is skipped and ShowDialog stays False.
-        If ShowDialog = False And (gid.GStr_Tab = "Resources-Folders" Or gid.GStr_Tab = "Resources-Files" Or gid.GStr_Tab = "Domains-Summary" Or gid.GStr_Tab = "Domains-Shares" Or gid.GStr_Tab = "Domains-Applications") Then
+        If ShowDialog = False And (objDataHandler.GStr_Tab = "Resources-Folders" Or objDataHandler.GStr_Tab = "Resources-Files" Or objDataHandler.GStr_Tab = "Domains-Summary" Or objDataHandler.GStr_Tab = "Domains-Shares" Or objDataHandler.GStr_Tab = "Domains-Applications") Then
             If Not (CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise.SelectedNode.ImageKey = "domainerror" Or CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise.SelectedNode.ImageKey = "computererror") Then
-                If gid.GStr_Tab = "Resources-Folders" Then
+                If objDataHandler.GStr_Tab = "Resources-Folders" Then
                     Dim SQLStr1 As String = String.Empty
                     Dim SQLStr2 As String = String.Empty
                     'Set GObj_DataHandler....
 
-                    SetDomain_Host(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise, gid.GStr_Resource)
+                    SetDomain_Host(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise, objDataHandler.GStr_Resource)
                     If ADConnectionManager.BackEndDatabase = 0 Then
                         ' For resource reports Src is the host with a leading \\, e.g. host SRV1
                         ' gives Src='\\SRV1'. Domain reports match on the bare domain name.
-                        SQLStr1 = "Select ReportStatus from tblStatus Where Src=" & Quotes("\\" & gid.GStr_Host) & " And ReportName = " & Quotes("Folders")
-                        SQLStr2 = "Select ReportStatus,ReportDate from tblStatus Where Src=" & Quotes("\\" & gid.GStr_Host) & " And ReportName = " & Quotes("Folders")
+                        SQLStr1 = "Select ReportStatus from tblStatus Where Src=" & Quotes("\\" & objDataHandler.GStr_Host) & " And ReportName = " & Quotes("Folders")
+                        SQLStr2 = "Select ReportStatus,ReportDate from tblStatus Where Src=" & Quotes("\\" & objDataHandler.GStr_Host) & " And ReportName = " & Quotes("Folders")
                     Else
-                        SQLStr1 = "Select ReportStatus from [" & ADConnectionManager.GetSQLTablesName & "ResourcetblStatus] Where Src=" & Quotes("\\" & gid.GStr_Host) & " And ReportName = " & Quotes("Folders")
-                        SQLStr2 = "Select ReportStatus,ReportDate from [" & ADConnectionManager.GetSQLTablesName & "ResourcetblStatus] Where Src=" & Quotes("\\" & gid.GStr_Host) & " And ReportName = " & Quotes("Folders")
+                        SQLStr1 = "Select ReportStatus from [" & ADConnectionManager.GetSQLTablesName & "ResourcetblStatus] Where Src=" & Quotes("\\" & objDataHandler.GStr_Host) & " And ReportName = " & Quotes("Folders")
+                        SQLStr2 = "Select ReportStatus,ReportDate from [" & ADConnectionManager.GetSQLTablesName & "ResourcetblStatus] Where Src=" & Quotes("\\" & objDataHandler.GStr_Host) & " And ReportName = " & Quotes("Folders")
                     End If
                     ' ShowDialog becomes True when no status row exists for this source and
                     ' report, and the scan options dialog then opens.
-                    ShowDialog = Not HasData(SQLStr1, IIf(ADConnectionManager.BackEndDatabase = 0, gid.DbName("Resources"), gid.SingleSQLDbName("Resources")))
+                    ShowDialog = Not HasData(SQLStr1, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")))
                     If ShowDialog = False Then
                         If ADConnectionManager.BackEndDatabase = 0 Then
-                            GetReportStatusWithTableName(SQLStr2, IIf(ADConnectionManager.BackEndDatabase = 0, gid.DbName("Resources"), gid.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
+                            GetReportStatusWithTableName(SQLStr2, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
                         Else
-                            GetReportStatusWithTableName(SQLStr2, IIf(ADConnectionManager.BackEndDatabase = 0, gid.DbName("Resources"), gid.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
+                            GetReportStatusWithTableName(SQLStr2, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
                         End If
                         MakeForcedRefresh(ReportGenerated, ShowDialog, ABForced)
                     End If
-                ElseIf gid.GStr_Tab = "Resources-Files" Then
+                ElseIf objDataHandler.GStr_Tab = "Resources-Files" Then
                     Dim SQLStr1 As String = String.Empty
                     Dim SQLStr2 As String = String.Empty
                     'Set GObj_DataHandler....
 
-                    SetDomain_Host(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise, gid.GStr_Resource)
+                    SetDomain_Host(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise, objDataHandler.GStr_Resource)
                     If ADConnectionManager.BackEndDatabase = 0 Then
-                        SQLStr1 = "Select ReportStatus from tblStatus Where Src=" & Quotes("\\" & gid.GStr_Host) & " And ReportName = " & Quotes("Files")
-                        SQLStr2 = "Select ReportStatus,ReportDate from tblStatus Where Src=" & Quotes("\\" & gid.GStr_Host) & " And ReportName = " & Quotes("Files")
+                        SQLStr1 = "Select ReportStatus from tblStatus Where Src=" & Quotes("\\" & objDataHandler.GStr_Host) & " And ReportName = " & Quotes("Files")
+                        SQLStr2 = "Select ReportStatus,ReportDate from tblStatus Where Src=" & Quotes("\\" & objDataHandler.GStr_Host) & " And ReportName = " & Quotes("Files")
                     Else
-                        SQLStr1 = "Select ReportStatus from [" & ADConnectionManager.GetSQLTablesName & "ResourcetblStatus] Where Src=" & Quotes("\\" & gid.GStr_Host) & " And ReportName = " & Quotes("Files")
-                        SQLStr2 = "Select ReportStatus,ReportDate from [" & ADConnectionManager.GetSQLTablesName & "ResourcetblStatus] Where Src=" & Quotes("\\" & gid.GStr_Host) & " And ReportName = " & Quotes("Files")
+                        SQLStr1 = "Select ReportStatus from [" & ADConnectionManager.GetSQLTablesName & "ResourcetblStatus] Where Src=" & Quotes("\\" & objDataHandler.GStr_Host) & " And ReportName = " & Quotes("Files")
+                        SQLStr2 = "Select ReportStatus,ReportDate from [" & ADConnectionManager.GetSQLTablesName & "ResourcetblStatus] Where Src=" & Quotes("\\" & objDataHandler.GStr_Host) & " And ReportName = " & Quotes("Files")
                     End If
-                    ShowDialog = Not HasData(SQLStr1, IIf(ADConnectionManager.BackEndDatabase = 0, gid.DbName("Resources"), gid.SingleSQLDbName("Resources")))
+                    ShowDialog = Not HasData(SQLStr1, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")))
                     If ShowDialog = False Then
                         If ADConnectionManager.BackEndDatabase = 0 Then
-                            GetReportStatusWithTableName(SQLStr2, IIf(ADConnectionManager.BackEndDatabase = 0, gid.DbName("Resources"), gid.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
+                            GetReportStatusWithTableName(SQLStr2, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
                         Else
-                            GetReportStatusWithTableName(SQLStr2, IIf(ADConnectionManager.BackEndDatabase = 0, gid.DbName("Resources"), gid.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
+                            GetReportStatusWithTableName(SQLStr2, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
                         End If
                         MakeForcedRefresh(ReportGenerated, ShowDialog, ABForced)
                     End If
-                ElseIf gid.GStr_Tab = "Domains-Summary" Or gid.GStr_Tab = "Domains-Shares" Or gid.GStr_Tab = "Domains-Applications" Then
+                ElseIf objDataHandler.GStr_Tab = "Domains-Summary" Or objDataHandler.GStr_Tab = "Domains-Shares" Or objDataHandler.GStr_Tab = "Domains-Applications" Then
                     Dim TmpStrMe As String
                     Dim SQLStr1 As String
                     Dim SQLStr2 As String
                     'Set GObj_DataHandler....
 
-                    SetDomain_Host(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise, gid.GStr_Resource)
+                    SetDomain_Host(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise, objDataHandler.GStr_Resource)
                     ' The report name is the text after the dash, e.g. Domains-Shares gives
                     ' Shares.
-                    TmpStrMe = Mid$(gid.GStr_Tab, InStr(gid.GStr_Tab, "-") + 1)
+                    TmpStrMe = Mid$(objDataHandler.GStr_Tab, InStr(objDataHandler.GStr_Tab, "-") + 1)
                     SQLStr1 = String.Empty
                     SQLStr2 = String.Empty
                     If ADConnectionManager.BackEndDatabase = 0 Then
-                        SQLStr1 = "Select ReportStatus from tblStatus Where Src=" & Quotes(gid.GStr_Domain) & " And ReportName = " & Quotes(TmpStrMe)
-                        SQLStr2 = "Select ReportStatus,ReportDate from tblStatus Where Src=" & Quotes(gid.GStr_Domain) & " And ReportName = " & Quotes(TmpStrMe)
+                        SQLStr1 = "Select ReportStatus from tblStatus Where Src=" & Quotes(objDataHandler.GStr_Domain) & " And ReportName = " & Quotes(TmpStrMe)
+                        SQLStr2 = "Select ReportStatus,ReportDate from tblStatus Where Src=" & Quotes(objDataHandler.GStr_Domain) & " And ReportName = " & Quotes(TmpStrMe)
                     ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                        SQLStr1 = "Select ReportStatus from [" & ADConnectionManager.GetSQLTablesName & "StandardDomtblStatus] Where Src=" & Quotes(gid.GStr_Domain) & " And ReportName = " & Quotes(TmpStrMe)
-                        SQLStr2 = "Select ReportStatus,ReportDate from [" & ADConnectionManager.GetSQLTablesName & "StandardDomtblStatus] Where Src=" & Quotes(gid.GStr_Domain) & " And ReportName = " & Quotes(TmpStrMe)
+                        SQLStr1 = "Select ReportStatus from [" & ADConnectionManager.GetSQLTablesName & "StandardDomtblStatus] Where Src=" & Quotes(objDataHandler.GStr_Domain) & " And ReportName = " & Quotes(TmpStrMe)
+                        SQLStr2 = "Select ReportStatus,ReportDate from [" & ADConnectionManager.GetSQLTablesName & "StandardDomtblStatus] Where Src=" & Quotes(objDataHandler.GStr_Domain) & " And ReportName = " & Quotes(TmpStrMe)
                     End If
-                    ShowDialog = Not HasData(SQLStr1, IIf(ADConnectionManager.BackEndDatabase = 0, gid.DbName("Domains"), gid.SingleSQLDbName("Domains")))
+                    ShowDialog = Not HasData(SQLStr1, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("Domains"), objDataHandler.SingleSQLDbName("Domains")))
                     If ShowDialog = False Then
                         If ADConnectionManager.BackEndDatabase = 0 Then
-                            GetReportStatusWithTableName(SQLStr2, IIf(ADConnectionManager.BackEndDatabase = 0, gid.DbName("Domains"), gid.SingleSQLDbName("Domains")), ReportGenerated, ReportStatus)
+                            GetReportStatusWithTableName(SQLStr2, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("Domains"), objDataHandler.SingleSQLDbName("Domains")), ReportGenerated, ReportStatus)
                         Else
-                            GetReportStatusWithTableName(SQLStr2, IIf(ADConnectionManager.BackEndDatabase = 0, gid.DbName("Domains"), gid.SingleSQLDbName("Domains")), ReportGenerated, ReportStatus)
+                            GetReportStatusWithTableName(SQLStr2, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("Domains"), objDataHandler.SingleSQLDbName("Domains")), ReportGenerated, ReportStatus)
                         End If
                         MakeForcedRefresh(ReportGenerated, ShowDialog, ABForced)
                     End If
-                ElseIf gid.GStr_Resource = "EnvironmentInfos" Then
+                ElseIf objDataHandler.GStr_Resource = "EnvironmentInfos" Then
                     Dim TmpStrMe As String
                     Dim SQLStr1 As String
                     Dim DBN As String
                     'Set GObj_DataHandler....
 
-                    SetDomain_Host(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise, gid.GStr_Resource)
-                    TmpStrMe = Mid$(gid.GStr_Tab, InStr(gid.GStr_Tab, "-") + 1)
-                    SQLStr1 = "Select ReportStatus from [tblStatus] Where Src=" & Quotes(gid.GStr_Domain) & " And ReportName = " & Quotes(TmpStrMe)
-                    DBN = IIf(ADConnectionManager.BackEndDatabase = 0, gid.DbName(gid.GStr_Resource), gid.SingleSQLDbName(gid.GStr_Resource))
+                    SetDomain_Host(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise, objDataHandler.GStr_Resource)
+                    TmpStrMe = Mid$(objDataHandler.GStr_Tab, InStr(objDataHandler.GStr_Tab, "-") + 1)
+                    SQLStr1 = "Select ReportStatus from [tblStatus] Where Src=" & Quotes(objDataHandler.GStr_Domain) & " And ReportName = " & Quotes(TmpStrMe)
+                    DBN = IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName(objDataHandler.GStr_Resource), objDataHandler.SingleSQLDbName(objDataHandler.GStr_Resource))
                     ShowDialog = Not HasData(SQLStr1, DBN)
                 End If
             End If
         End If
-        If gid.GStr_Resource = "Events" And ShowDialog = True Then
-        ElseIf gid.GStr_Resource = "Resources" And ShowDialog = True Then
-            If gid.GStr_Tab = "Resources-Folders" Or gid.GStr_Tab = "Resources-Files" Then
+        If objDataHandler.GStr_Resource = "Events" And ShowDialog = True Then
+        ElseIf objDataHandler.GStr_Resource = "Resources" And ShowDialog = True Then
+            If objDataHandler.GStr_Tab = "Resources-Folders" Or objDataHandler.GStr_Tab = "Resources-Files" Then
                 Dim countOf As ResourceSelectionDialog = New ResourceSelectionDialog
-                If gid.GStr_Tab = "Resources-Folders" Then
+                If objDataHandler.GStr_Tab = "Resources-Folders" Then
                     countOf.objectType = NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum.ObjectTypeFolders
-                ElseIf gid.GStr_Tab = "Resources-Files" Then
+                ElseIf objDataHandler.GStr_Tab = "Resources-Files" Then
                     countOf.objectType = NTFSSecurityManagementSuiteCommon.mVariables.ObjectTypeEnum.ObjectTypeFiles
                 End If
-                countOf.DomainName = gid.GstrCustomDomainName
+                countOf.DomainName = objDataHandler.GstrCustomDomainName
                 ' Screen updates of the report form are frozen while the modal dialog is open, and
                 ' released with 0 as soon as it closes.
-                LockWindowUpdate(gid.GFrm.Handle.ToInt32)
+                LockWindowUpdate(objDataHandler.GFrm.Handle.ToInt32)
                 countOf.ShowDialog(My.Forms.MainForm)
                 countOf = Nothing
                 LockWindowUpdate(0)
-                gid.GFrm.Refresh()
+                objDataHandler.GFrm.Refresh()
                 ' DoCollect and ABForced both follow the dialog's cancel flag. When no dialog is
                 ' shown, DoCollect keeps its default False, so the stored data is read rather than
                 ' collected, and ABForced keeps the caller's value.
-                DoCollect = Not gid.GFrm.IsCancelled
-                ABForced = Not gid.GFrm.IsCancelled
+                DoCollect = Not objDataHandler.GFrm.IsCancelled
+                ABForced = Not objDataHandler.GFrm.IsCancelled
             End If
-        ElseIf gid.GStr_Resource = "Domains" And ShowDialog = True Then
-            If gid.GStr_Tab = "Domains-Summary" Or gid.GStr_Tab = "Domains-Shares" Or gid.GStr_Tab = "Domains-Applications" Then
+        ElseIf objDataHandler.GStr_Resource = "Domains" And ShowDialog = True Then
+            If objDataHandler.GStr_Tab = "Domains-Summary" Or objDataHandler.GStr_Tab = "Domains-Shares" Or objDataHandler.GStr_Tab = "Domains-Applications" Then
                 LockWindowUpdate(My.Forms.MainForm.ActiveMdiChild.Handle.ToInt32)
                 My.Forms.frmSelectHosts.ShowDialog()
                 My.Forms.frmSelectHosts = Nothing
@@ -160,56 +160,56 @@ Partial Module ReportHelpers
                 My.Forms.frmSelectHosts = Nothing
                 ' The scan option and profile are read only after the host selection dialog
                 ' closes, and are passed to Collect below.
-                ServersApplyFilter = gid.GFrm.ScanOption
-                ScnPrfl = gid.GFrm.ScanProfileName
-                gid.GFrm.Refresh()
-                DoCollect = Not gid.GFrm.IsCancelled
-                ABForced = Not gid.GFrm.IsCancelled
+                ServersApplyFilter = objDataHandler.GFrm.ScanOption
+                ScnPrfl = objDataHandler.GFrm.ScanProfileName
+                objDataHandler.GFrm.Refresh()
+                DoCollect = Not objDataHandler.GFrm.IsCancelled
+                ABForced = Not objDataHandler.GFrm.IsCancelled
             End If
-        ElseIf gid.GStr_Resource = "EnvironmentInfos" And ShowDialog = True Then
+        ElseIf objDataHandler.GStr_Resource = "EnvironmentInfos" And ShowDialog = True Then
         End If
         ' Labels the node Server when it shows the greencomputer icon, otherwise Domain.
         My.Forms.MainForm.msg.Text = "Collecting data for '" & CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise.SelectedNode.Text & "'" & IIf(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise.SelectedNode.ImageKey = "greencomputer", " Server", " Domain") & "...     "
-        LockWindowUpdate(gid.GFrm.Handle.ToInt32)
+        LockWindowUpdate(objDataHandler.GFrm.Handle.ToInt32)
         Cursor.Current = Cursors.WaitCursor
         Dim val_fin As Boolean = False
         Application.DoEvents()
         If val_fin Then
         Else
             ' Falls back to the host name when no domain is set.
-            DomainName = IIf(Len(gid.GStr_Domain) = 0, gid.GStr_Host, gid.GStr_Domain)
+            DomainName = IIf(Len(objDataHandler.GStr_Domain) = 0, objDataHandler.GStr_Host, objDataHandler.GStr_Domain)
             ' The resource name loses its last character to give the type name, e.g. Resources
             ' gives Resource and Domains gives Domain.
-            TName = Left(gid.GStr_Resource, Len(gid.GStr_Resource) - 1)
+            TName = Left(objDataHandler.GStr_Resource, Len(objDataHandler.GStr_Resource) - 1)
             ' Clears the C, V and F flags from the previous run; they are appended again below
             ' from this run's result.
-            gid.GFrm.Tag = Replace(gid.GFrm.Tag, "C", "", 1, , vbBinaryCompare)
-            gid.GFrm.Tag = Replace(gid.GFrm.Tag, "V", "", 1, , vbBinaryCompare)
-            gid.GFrm.Tag = Replace(gid.GFrm.Tag, "F", "", 1, , vbBinaryCompare)
+            objDataHandler.GFrm.Tag = Replace(objDataHandler.GFrm.Tag, "C", "", 1, , vbBinaryCompare)
+            objDataHandler.GFrm.Tag = Replace(objDataHandler.GFrm.Tag, "V", "", 1, , vbBinaryCompare)
+            objDataHandler.GFrm.Tag = Replace(objDataHandler.GFrm.Tag, "F", "", 1, , vbBinaryCompare)
             ARKObject = CreateObjectForARKManager(TName)
-            SetDomain_Host(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise, gid.GStr_Resource)
+            SetDomain_Host(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise, objDataHandler.GStr_Resource)
             If ADConnectionManager.BackEndDatabase = 1 Then
                 ' The timestamp must be set on the handler before the handler is handed to the
                 ' collector on the next lines.
-                GObj_DataHandler.Gstr_TableTimeStamp = SetTimeStamp(gid.GStr_Resource)
+                GObj_DataHandler.Gstr_TableTimeStamp = SetTimeStamp(objDataHandler.GStr_Resource)
             End If
             ARKObject.GObj_DataHandler = GObj_DataHandler
-            If gid.GStr_Resource = "Events" Then
-            ElseIf gid.GStr_Resource = "Registrys" Then
-            ElseIf gid.GStr_Resource = "Resources" And (gid.GStr_Tab = "Resources-Folders" Or gid.GStr_Tab = "Resources-Files") Then
-                ARKObject.ListOfShares = gid.GFrm.ListOfShares
-                ARKObject.ListOption = gid.GFrm.ListOption
-                ARKObject.ListWhat = gid.GFrm.ListWhat
-                ARKObject.Enumerate = gid.GFrm.Enumerate
-                ARKObject.SubFolderLevel = gid.GFrm.SubFolderLevel
-                ARKObject.HideIdenticalPermissions = gid.GFrm.HideIdenticalPermissions
+            If objDataHandler.GStr_Resource = "Events" Then
+            ElseIf objDataHandler.GStr_Resource = "Registrys" Then
+            ElseIf objDataHandler.GStr_Resource = "Resources" And (objDataHandler.GStr_Tab = "Resources-Folders" Or objDataHandler.GStr_Tab = "Resources-Files") Then
+                ARKObject.ListOfShares = objDataHandler.GFrm.ListOfShares
+                ARKObject.ListOption = objDataHandler.GFrm.ListOption
+                ARKObject.ListWhat = objDataHandler.GFrm.ListWhat
+                ARKObject.Enumerate = objDataHandler.GFrm.Enumerate
+                ARKObject.SubFolderLevel = objDataHandler.GFrm.SubFolderLevel
+                ARKObject.HideIdenticalPermissions = objDataHandler.GFrm.HideIdenticalPermissions
                 ' The same scan options are copied to domain as well as to the collector.
-                domain.ListOfShares = gid.GFrm.ListOfShares
-                domain.ListOption = gid.GFrm.ListOption
-                domain.ListWhat = gid.GFrm.ListWhat
-                domain.Enumerate = gid.GFrm.Enumerate
-                domain.SubFolderLevel = gid.GFrm.SubFolderLevel
-                domain.HideIdenticalPermissions = gid.GFrm.HideIdenticalPermissions
+                domain.ListOfShares = objDataHandler.GFrm.ListOfShares
+                domain.ListOption = objDataHandler.GFrm.ListOption
+                domain.ListWhat = objDataHandler.GFrm.ListWhat
+                domain.Enumerate = objDataHandler.GFrm.Enumerate
+                domain.SubFolderLevel = objDataHandler.GFrm.SubFolderLevel
+                domain.HideIdenticalPermissions = objDataHandler.GFrm.HideIdenticalPermissions
                 If ADConnectionManager.BackEndDatabase = 1 Then
                     ARKObject.Gstr_TableTimeStamp = "Resource"
                 End If
@@ -217,9 +217,9 @@ Partial Module ReportHelpers
                 If DoCollect Then
                     Ok = ARKObject.Collect(TmpStr, ABForced, ReportGenerated)
                 Else
-                    GetReportCollectionDate(gid.GStr_Tab, ReportGenerated, ReportStatus)
+                    GetReportCollectionDate(objDataHandler.GStr_Tab, ReportGenerated, ReportStatus)
                 End If
-            ElseIf (gid.GStr_Resource = "Domains" And (gid.GStr_Tab = "Domains-Summary" Or gid.GStr_Tab = "Domains-Shares" Or gid.GStr_Tab = "Domains-Applications")) Then
+            ElseIf (objDataHandler.GStr_Resource = "Domains" And (objDataHandler.GStr_Tab = "Domains-Summary" Or objDataHandler.GStr_Tab = "Domains-Shares" Or objDataHandler.GStr_Tab = "Domains-Applications")) Then
                 ARKObject.ConnectionMGRObject = NTFSSecurityManagementSuiteCommon.mVariables.gobjConnectionMGR
                 ConMGR = GObj_DataHandler.GStr_Domain
                 ' Credentials come from the stored connection for the domain. When none is found
@@ -243,10 +243,10 @@ Partial Module ReportHelpers
                 ' Collect is called.
                 If ADConnectionManager.EnumerationMode = 1 Then
                     If ServersApplyFilter = 0 Then
-                        If gid.GStr_Tab <> "Domains-Trust" Then
-                            If Not gid.GFrm.IsCancelled Then
+                        If objDataHandler.GStr_Tab <> "Domains-Trust" Then
+                            If Not objDataHandler.GFrm.IsCancelled Then
                                 If DoCollect Then
-                                    ADConnectionManager.SaveComputerListForADEntireDomainScan(ConMGR, gid.DbName(gid.GStr_Resource), GObj_DataHandler.SingleSQLDbName(gid.GStr_Resource))
+                                    ADConnectionManager.SaveComputerListForADEntireDomainScan(ConMGR, objDataHandler.DbName(objDataHandler.GStr_Resource), GObj_DataHandler.SingleSQLDbName(objDataHandler.GStr_Resource))
                                     ServersApplyFilter = 1
                                 End If
                             End If
@@ -261,11 +261,11 @@ Partial Module ReportHelpers
                     ADConnectionManager.GetUserNamePasswordForDomain(ConMGR, myGroup, myLogin)
                     Ok = ARKObject.Collect(myGroup, myLogin, TmpStr, ABForced, ServersApplyFilter, ScnPrfl, ReportGenerated)
                 Else
-                    GetReportCollectionDate(gid.GStr_Tab, ReportGenerated, ReportStatus)
+                    GetReportCollectionDate(objDataHandler.GStr_Tab, ReportGenerated, ReportStatus)
                 End If
                 ' Runs after a cancelled dialog. If tblADServers holds no rows for the domain, the
                 ' domain's report rows and its status row are deleted.
-                If Not DoCollect AndAlso gid.GFrm.IsCancelled Then
+                If Not DoCollect AndAlso objDataHandler.GFrm.IsCancelled Then
                     Dim SaTableName As String = String.Empty
                     If ADConnectionManager.BackEndDatabase = 1 Then
                         SaTableName = ADConnectionManager.GetSQLTablesName & "MainDB"
@@ -280,71 +280,71 @@ Partial Module ReportHelpers
                         Dim DBB As String = IIf(ADConnectionManager.BackEndDatabase = 0, CurrentPath(SqlResults, True), ADConnectionManager.GetSQLDBName)
                         If HasData(SQLget, DBB) Then
                         Else
-                            If gid.GStr_Tab <> "Domains-Trust" Then
-                                For i As Integer = 0 To UBound(GetTables(gid.GStr_Tab))
+                            If objDataHandler.GStr_Tab <> "Domains-Trust" Then
+                                For i As Integer = 0 To UBound(GetTables(objDataHandler.GStr_Tab))
                                     If ADConnectionManager.BackEndDatabase = 0 Then
-                                        DeleteTableRows(GetTables(gid.GStr_Tab)(i), gid.DbName("."), "[Domain Name]=" & Quotes(gid.GStr_Domain))
+                                        DeleteTableRows(GetTables(objDataHandler.GStr_Tab)(i), objDataHandler.DbName("."), "[Domain Name]=" & Quotes(objDataHandler.GStr_Domain))
                                     Else
-                                        ZapSQLTable(GetTables(gid.GStr_Tab)(i), gid.SingleSQLDbName("."), "[Domain Name]=" & Quotes(gid.GStr_Domain))
+                                        ZapSQLTable(GetTables(objDataHandler.GStr_Tab)(i), objDataHandler.SingleSQLDbName("."), "[Domain Name]=" & Quotes(objDataHandler.GStr_Domain))
                                     End If
                                 Next i
                                 If ADConnectionManager.BackEndDatabase = 0 Then
-                                    DeleteTableRows("tblStatus", gid.DbName("."), "Src=" & Quotes(gid.GStr_Domain) & " And ReportName=" & Quotes(gid.CollectionKey()))
+                                    DeleteTableRows("tblStatus", objDataHandler.DbName("."), "Src=" & Quotes(objDataHandler.GStr_Domain) & " And ReportName=" & Quotes(objDataHandler.CollectionKey()))
                                 Else
-                                    ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & gid.GetTableResName(".") & "tblStatus]", gid.SingleSQLDbName("."), "Src=" & Quotes(gid.GStr_Domain) & " And ReportName=" & Quotes(gid.CollectionKey()))
+                                    ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & objDataHandler.GetTableResName(".") & "tblStatus]", objDataHandler.SingleSQLDbName("."), "Src=" & Quotes(objDataHandler.GStr_Domain) & " And ReportName=" & Quotes(objDataHandler.CollectionKey()))
                                 End If
                             End If
                         End If
                     End If
                 End If
-            ElseIf gid.GStr_Resource = "Policies" Then
+            ElseIf objDataHandler.GStr_Resource = "Policies" Then
                 ' Policies takes the form handle saved earlier in place of ReportGenerated.
-                Ok = ARKObject.Collect(TmpStr, ABForced, gfrg)
+                Ok = ARKObject.Collect(TmpStr, ABForced, intFormHandle)
             Else
                 Dim libs As String = String.Empty
                 Ok = ARKObject.Collect(TmpStr, ABForced, ReportGenerated)
             End If
             ' Window updates are unlocked before the grid is filled so it can paint.
             LockWindowUpdate(0)
-            gid.GFrm.BringToFront()
-            gid.GFrm.Refresh()
+            objDataHandler.GFrm.BringToFront()
+            objDataHandler.GFrm.Refresh()
             Application.DoEvents()
             If (Ok) Then
                 ' The Canceled and Done flags are recorded only for tabs other than these.
-                If Not (gid.GStr_Tab = "Resources-Folders" Or gid.GStr_Tab = "Domains-Summary" Or gid.GStr_Tab = "Resources-Files" Or gid.GStr_Resource = "EnvironmentInfos") Then
-                    If TmpStr = "Canceled" Then gid.GFrm.Tag = gid.GFrm.Tag & "C"
-                    If TmpStr = "Done" Then gid.GFrm.Tag = gid.GFrm.Tag & "D"
+                If Not (objDataHandler.GStr_Tab = "Resources-Folders" Or objDataHandler.GStr_Tab = "Domains-Summary" Or objDataHandler.GStr_Tab = "Resources-Files" Or objDataHandler.GStr_Resource = "EnvironmentInfos") Then
+                    If TmpStr = "Canceled" Then objDataHandler.GFrm.Tag = objDataHandler.GFrm.Tag & "C"
+                    If TmpStr = "Done" Then objDataHandler.GFrm.Tag = objDataHandler.GFrm.Tag & "D"
                 End If
-                If (ARKObject.IsCustomized) Then gid.GFrm.Tag = gid.GFrm.Tag & "V"
-                If (ARKObject.IsFiltered) Then gid.GFrm.Tag = gid.GFrm.Tag & "F"
+                If (ARKObject.IsCustomized) Then objDataHandler.GFrm.Tag = objDataHandler.GFrm.Tag & "V"
+                If (ARKObject.IsFiltered) Then objDataHandler.GFrm.Tag = objDataHandler.GFrm.Tag & "F"
                 ' Backend 0 fills the grid from Access and backend 1 from SQL Server. Any other
                 ' value leaves the grid empty.
                 If (ADConnectionManager.BackEndDatabase = 0) Then
-                    FillDGrid(gid.GGrid, ARKObject.Query, gid.DbName("."), "", False, True)
+                    FillDGrid(objDataHandler.GGrid, ARKObject.Query, objDataHandler.DbName("."), "", False, True)
                 Else
                     If (ADConnectionManager.BackEndDatabase = 1) Then
-                        FillDGridSQL(gid.GGrid, ARKObject.Query, gid.SingleSQLDbName("."), "", False, True)
+                        FillDGridSQL(objDataHandler.GGrid, ARKObject.Query, objDataHandler.SingleSQLDbName("."), "", False, True)
                     End If
                 End If
                 ' The query and database are kept on the form so the report viewer can run the
                 ' same query.
-                gid.GFrm.ReportViewerSQLQuery = ARKObject.Query
-                gid.GFrm.ReportDBName = IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("."), GObj_DataHandler.SingleSQLDbName("."))
-                gid.GFrm.ReportDate = ReportGenerated
+                objDataHandler.GFrm.ReportViewerSQLQuery = ARKObject.Query
+                objDataHandler.GFrm.ReportDBName = IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("."), GObj_DataHandler.SingleSQLDbName("."))
+                objDataHandler.GFrm.ReportDate = ReportGenerated
             End If
             ' The collector's reference to the shared handler is dropped before the collector is
             ' released.
             ARKObject.GObj_DataHandler = Nothing
             ARKObject = Nothing
-            gid.GFrm.Enabled = True
+            objDataHandler.GFrm.Enabled = True
             ' ReportDate is set even when collection returned False.
-            gid.GFrm.ReportDate = ReportGenerated
-            If gid.GStr_Resource = "Events" Then
-                gid.GStr_Host = HostSv
+            objDataHandler.GFrm.ReportDate = ReportGenerated
+            If objDataHandler.GStr_Resource = "Events" Then
+                objDataHandler.GStr_Host = HostSv
             End If
             Cursor.Current = Cursors.Default
             SetStatus()
-            gid = Nothing
+            objDataHandler = Nothing
         End If
         ' Unlocks again on every path, since a lock may still be held if an earlier step failed.
         LockWindowUpdate(0)
