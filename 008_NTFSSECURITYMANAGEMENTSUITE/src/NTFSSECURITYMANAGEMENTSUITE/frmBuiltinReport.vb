@@ -11,9 +11,9 @@ Partial Public Class frmPowerSearchReports
         objProcessingDlg.ShowProgressBar(False)
         objProcessingDlg.ShowCancelButton(True)
         objProcessingDlg.SetTitle("Collecting data...")
-        Dim dybrb As String
-        dybrb = String.Empty
-        dybrb = gobjBuiltinReportSelectionInfo.ReportKey
+        Dim strReportKey As String
+        strReportKey = String.Empty
+        strReportKey = gobjBuiltinReportSelectionInfo.ReportKey
         ' Collection is awaited before the dialog closes, so the grid refresh only runs after all
         ' report data is in.
         Await CollectReport(isReferesh)
