@@ -330,17 +330,17 @@ Partial Public Class frmManagerPowerSearchWizard
                     If _accountsByServer.Count > 0 Then
                         strUserDomainGroupName = ""
                         intTotalCount = _accountsByServer.Count
-                        For Each htgg As KeyValuePair(Of String, List(Of String)) In _accountsByServer
+                        For Each objAccountEntry As KeyValuePair(Of String, List(Of String)) In _accountsByServer
                             intCurrent = intCurrent + 1
                             ' Progress reads, for example, "Adding user or group accounts 3 of 10"
                             ' for the third of ten entries.
                             objStatusUpdater.OnProcessStatusUpdate("Adding user or group accounts " & intCurrent & " of " & intTotalCount)
-                            objList = htgg.Value
-                            strUserDomainGroupName = htgg.Key
+                            objList = objAccountEntry.Value
+                            strUserDomainGroupName = objAccountEntry.Key
                             ' Each list must hold at least two entries, passed as items 0 and 1. A
                             ' shorter list throws, and the Catch then skips the remaining
                             ' accounts.
-                            AddCollectedUsersToGrid(SummaryGrid, htgg.Key, objList(0).ToString(), objList(1).ToString())
+                            AddCollectedUsersToGrid(SummaryGrid, objAccountEntry.Key, objList(0).ToString(), objList(1).ToString())
                         Next
                     End If
             End Select
