@@ -457,16 +457,16 @@ Public Class frmShareLoadDlg
 
     End Sub
     Private Sub AddItem(ByRef lvItemCollection As ListView, ByVal strItem As String, ByVal strExplicit As String, ByVal strInherit As String)
-        Dim igono As ListViewItem
-        igono = lvItemCollection.Items.Add(strItem, strItem, "")
-        If igono.SubItems.Count > 1 Then
-            igono.SubItems(0).Text = strExplicit
-            igono.SubItems(0).Tag = strInherit
+        Dim objItem As ListViewItem
+        objItem = lvItemCollection.Items.Add(strItem, strItem, "")
+        If objItem.SubItems.Count > 1 Then
+            objItem.SubItems(0).Text = strExplicit
+            objItem.SubItems(0).Tag = strInherit
         Else
-            Dim igonoSubitem As New ListViewItem.ListViewSubItem
-            igonoSubitem.Text = strExplicit
-            igonoSubitem.Tag = strInherit
-            igono.SubItems.Insert(1, igonoSubitem)
+            Dim objSubItem As New ListViewItem.ListViewSubItem
+            objSubItem.Text = strExplicit
+            objSubItem.Tag = strInherit
+            objItem.SubItems.Insert(1, objSubItem)
         End If
 
     End Sub
