@@ -278,7 +278,7 @@ Partial Public Class frmModifyPermissions
             ' A second lookup is made only when the first gave no SID and both the session check
             ' and the remote registry open succeed for systemname.
             If (ConvertedString = "") Then
-                If CheckSessionStatus(systemname, Toyon) Then
+                If CheckSessionStatus(systemname, _isPowerExport) Then
                     If IsRegistryAccessAllowed(systemname, DEFAULT_REGISTRY_PATH) Then
                         domainName = Nothing
                         res = LookupAccountName(systemname, username, emptySid, Groulen, domainName, reflen, peUsed)

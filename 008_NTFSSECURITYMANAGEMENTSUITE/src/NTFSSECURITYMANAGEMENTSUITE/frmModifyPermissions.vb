@@ -206,7 +206,7 @@ Partial Public Class frmModifyPermissions
     ''' </summary>
     Public Const DEFAULT_REGISTRY_PATH As String = "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall"
     Private _lastSearchText As String = String.Empty
-    Private Toyon As String = String.Empty
+    Private _isPowerExport As String = String.Empty
     Private _selectedIndexes As New List(Of Integer)
     Private _selectedAccountNames As New List(Of String)
     Private LastSelectedPath As String = String.Empty
