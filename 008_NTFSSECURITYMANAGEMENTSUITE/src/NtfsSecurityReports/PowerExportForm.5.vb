@@ -26,7 +26,7 @@ Namespace NtfsSecurityReports
                     Grid.Rows(RowIndex).Cells(4).Style.ForeColor = Color.Blue
                     Grid.Rows(RowIndex).Cells(4).Style.Font = New Font("Tahoma", 9.0F, FontStyle.Underline)
                     ' Owner must be set before AddRow, or this line throws NullReferenceException.
-                    Grid.Rows(RowIndex).Tag = Owner.kcn
+                    Grid.Rows(RowIndex).Tag = Owner.RowTag
                 End Sub
             End Class
 

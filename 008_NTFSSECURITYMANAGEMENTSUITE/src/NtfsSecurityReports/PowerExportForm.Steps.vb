@@ -11,7 +11,7 @@ Partial Friend Class PowerExportForm
 
     Partial Friend Class EntryRows
         ''' <summary>The value each written row carries as its Tag.</summary>
-        Public kcn As Object
+        Public RowTag As Object
     End Class
 
     ''' <summary>The Security Vulnerabilities reports (015's catalogue) as the first page's tree.</summary>
