@@ -49,22 +49,22 @@ Partial Friend Class EnterpriseSelectionForm
             '***************************************************************************************************************
             'Open the database connection
             '***************************************************************************************************************
-            If Not gobjReportInfo.IsSearchReport Then 'TASK#18122008
+            If Not gobjReportInfo.IsSearchReport Then
                 blnRetVal = ReportHelpers.OpenConnection(objConn, StartupModule.GObj_DataHandler.DbName("Reports"))
-            Else 'TASK#18122008
+            Else
                 blnRetVal = ReportHelpers.OpenConnection(objConn, StartupModule.GObj_DataHandler.DbName("Power Search"))
-            End If 'TASK#18122008
+            End If
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             '***************************************************************************************************************
             'Open the database connection
             '***************************************************************************************************************
-            If Not gobjReportInfo.IsSearchReport Then 'TASK#18122008
+            If Not gobjReportInfo.IsSearchReport Then
                 blnRetVal = ReportHelpers.OpenDBConnectionEx(objConn, StartupModule.GObj_DataHandler.SingleSQLDbName("Reports"))
                 strTableResourceName = StartupModule.GObj_DataHandler.GetTableResName("Reports")
-            Else 'TASK#18122008
+            Else
                 blnRetVal = ReportHelpers.OpenDBConnectionEx(objConn, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 strTableResourceName = StartupModule.GObj_DataHandler.GetTableResName("Power Search")
-            End If 'TASK#18122008
+            End If
         End If
 
         Dim strNetbiosName As String
@@ -74,15 +74,15 @@ Partial Friend Class EnterpriseSelectionForm
             '********************************************************************************************************
             'Delete all Values of the passed ObjType from the recordset
             '********************************************************************************************************
-            If Not gobjReportInfo.IsSearchReport Then 'TASK#18122008
+            If Not gobjReportInfo.IsSearchReport Then
                 ' The delete key follows the mode: Report Name for reports, TaskName (the
                 ' temporary report name) for searches. No transaction is opened, so an error while
                 ' adding rows leaves only the rows written up to that point. Option 128 is ADO's
                 ' adExecuteNoRecords, so the statement returns no recordset.
                 objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName & strTableResourceName & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportNameForObj) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjType), , 128S)
-            Else 'TASK#18122008
-                objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName & strTableResourceName & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjType), , 128S) 'TASK#18122008
-            End If 'TASK#18122008
+            Else
+                objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName & strTableResourceName & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjType), , 128S)
+            End If
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 '********************************************************************************************************
                 'Initialize the recordset infra-structure
@@ -119,11 +119,11 @@ Partial Friend Class EnterpriseSelectionForm
                     '*******************************************************************************************************************
                     'Set the temp report name
                     '*******************************************************************************************************************
-                    If gobjReportInfo.IsSearchReport Then 'TASK#18122008
+                    If gobjReportInfo.IsSearchReport Then
                         ' TaskName is filled only in search mode, and report rows leave it unset.
                         ' That is why the report-mode delete keys on Report Name.
-                        objRs("TaskName") = gobjReportInfo.TempReportName 'TASK#18122008
-                    End If 'TASK#18122008
+                        objRs("TaskName") = gobjReportInfo.TempReportName
+                    End If
                     '*******************************************************************************************************************
                     'Set the host name
                     '*******************************************************************************************************************
@@ -298,7 +298,6 @@ ErrHandler:
                         'Set the host name
                         '*******************************************************************************************************************
                         If Not IsDBNull(objRs("Host Name").value) And Not String.IsNullOrEmpty(strHostName) Then
-                            'CHANGE#28102008
                             If Not mcurrentNode Is Nothing Then
                                 mcurrentNode.ImageKey = "unchecked"
                                 mcurrentNode.SelectedImageKey = "unchecked"
@@ -387,12 +386,12 @@ ErrHandler:
         Try
             ' The tree is refilled only when forest enumeration returns True; otherwise it is left
             ' as it is. Errors are logged, not shown.
-            If ADConnectionManager.EnumerateDomainsInForest() Then 'TASK#080808
-                If gobjReportInfo.AllowDomainSelection Then 'TASK#18122008
-                    ReportHelpers.FillTreeWithDomainsEX(tvwEnterprise, gobjReportInfo.LoadOnlyDomain, False, "unchecked", False) 'TASK#220709 'TASK#18122008
+            If ADConnectionManager.EnumerateDomainsInForest() Then
+                If gobjReportInfo.AllowDomainSelection Then
+                    ReportHelpers.FillTreeWithDomainsEX(tvwEnterprise, gobjReportInfo.LoadOnlyDomain, False, "unchecked", False)
                     VB6.SetDefault(cmdOK, True)
                 Else
-                    ReportHelpers.FillTreeWithDomainsEX(tvwEnterprise, gobjReportInfo.LoadOnlyDomain, False, "computers", False) 'TASK#220709 'TASK#18122008
+                    ReportHelpers.FillTreeWithDomainsEX(tvwEnterprise, gobjReportInfo.LoadOnlyDomain, False, "computers", False)
                     VB6.SetDefault(cmdOK, False)
                 End If
             End If
@@ -424,15 +423,15 @@ ErrHandler:
         'Functionality          :   This procedure is called whenever Refresh is clicked. The domains are reloaded in the tree.
         'Parameters             :   None
         '***************************************************************************************************************************
-        If gobjReportInfo.AllowDomainSelection Then 'TASK#18122008
+        If gobjReportInfo.AllowDomainSelection Then
             ' This is the same choice as in AddForestClick and RefreshDomainsWithBinding. With
             ' domain selection allowed, domains get the "unchecked" image and OK becomes the
             ' default button. Otherwise they get the "computers" image and OK is not the default.
             ' Keep the three in step.
-            ReportHelpers.FillTreeWithDomainsEX(tvwEnterprise, gobjReportInfo.LoadOnlyDomain, False, "unchecked", False) 'TASK#220709 'TASK#18122008
+            ReportHelpers.FillTreeWithDomainsEX(tvwEnterprise, gobjReportInfo.LoadOnlyDomain, False, "unchecked", False)
             VB6.SetDefault(cmdOK, True)
         Else
-            ReportHelpers.FillTreeWithDomainsEX(tvwEnterprise, gobjReportInfo.LoadOnlyDomain, False, "computers", False) 'TASK#220709 'TASK#18122008
+            ReportHelpers.FillTreeWithDomainsEX(tvwEnterprise, gobjReportInfo.LoadOnlyDomain, False, "computers", False)
             VB6.SetDefault(cmdOK, False)
         End If
     End Sub
@@ -445,11 +444,11 @@ ErrHandler:
         '*****************************************************************************************************************************
         ADConnectionManager.GetBindingOptions(strEnumObjType, blnCancelled, Nothing, True)
         ' The tree is refilled after the binding prompt whatever blnCancelled holds.
-        If gobjReportInfo.AllowDomainSelection Then 'TASK#18122008
-            ReportHelpers.FillTreeWithDomainsEX(tvwEnterprise, gobjReportInfo.LoadOnlyDomain, False, "unchecked", False) 'TASK#220709 'TASK#18122008
+        If gobjReportInfo.AllowDomainSelection Then
+            ReportHelpers.FillTreeWithDomainsEX(tvwEnterprise, gobjReportInfo.LoadOnlyDomain, False, "unchecked", False)
             VB6.SetDefault(cmdOK, True)
         Else
-            ReportHelpers.FillTreeWithDomainsEX(tvwEnterprise, gobjReportInfo.LoadOnlyDomain, False, "computers", False) 'TASK#220709 'TASK#18122008
+            ReportHelpers.FillTreeWithDomainsEX(tvwEnterprise, gobjReportInfo.LoadOnlyDomain, False, "computers", False)
             VB6.SetDefault(cmdOK, False)
         End If
     End Sub
@@ -463,7 +462,7 @@ ErrHandler:
     Function EnumerateAndValidateHostSelection_RT(ByRef objTreeview As System.Windows.Forms.TreeView, ByRef blnHasRootNode As Boolean) As Boolean
         '***************************************************************************************************************************
         'Procedure Name         :   EnumerateAndValidateHostSelection_RT
-        'Functionality          :   This procedure is called whenever TASK#121212 for Constructing the expanded tree
+        'Functionality          :   This procedure is called for Constructing the expanded tree
         'Parameters             :   ByVal objTreeview As Object, ByRef blnHasRootNode As Boolean
         '***************************************************************************************************************************
         On Error GoTo ErrHandler
@@ -532,7 +531,7 @@ ErrHandler:
                             ' are checked too. Loading and collecting act on tvwEnterprise, not on
                             ' objTreeview.
                             If objChildNode.FirstNode.ImageKey = "torch" Then
-                                ReportHelpers.FillTreeWithComputersForEnterPrise(tvwEnterprise, objChildNode, False, "greencomputer", "", True) 'TASK#220709
+                                ReportHelpers.FillTreeWithComputersForEnterPrise(tvwEnterprise, objChildNode, False, "greencomputer", "", True)
                             End If
                             ReportHelpers.SetChildNodes(objChildNode, True)
                             CollectSelectedEvalServers(tvwEnterprise, dicCollectedHosts)
