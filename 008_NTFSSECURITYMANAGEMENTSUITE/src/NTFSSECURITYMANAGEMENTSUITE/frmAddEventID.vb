@@ -791,7 +791,7 @@ Public Class frmAddEventID
                         ' read-only.
                         Dim EventIDListSource As New AutoCompleteStringCollection
 
-                        'Bug #3068: If it is add alerts case, only unconfigured eventIDs should be listed in the drop down.
+                        'If it is add alerts case, only unconfigured eventIDs should be listed in the drop down.
                         Dim EventIDSource As New List(Of String)
                         If _existingEventIds IsNot Nothing Then
                             ' Only IDs that are not already configured are offered; repeats across
@@ -940,7 +940,7 @@ Public Class frmAddEventID
 
                 For Each strName As String In MasterNodeList
 
-                    'Bug #2929 : If Host has been selected, the rest of the items should not be added
+                    'If Host has been selected, the rest of the items should not be added
                     Dim strhostname As String = String.Format("\\{0}", strServer)
                     ' This host match ignores case. Once the host is found, the list is reduced to
                     ' that entry and the remaining picked names are ignored. Example with server
