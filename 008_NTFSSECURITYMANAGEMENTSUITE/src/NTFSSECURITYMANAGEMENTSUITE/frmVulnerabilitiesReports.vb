@@ -14,7 +14,6 @@ Public Class frmVulnerabilitiesReports
     Private _sVSelectionInfoObject As BuiltinReportSelectionInfo
     Private StrFieldDisplayName As String
     Private strAllSharedFolderList As String = String.Empty
-    'TFS ID Bug : 233
     Private _strReportDate As String = String.Empty
     Private _blnIsReferesh As Boolean = False
     Private _strLoadingTimeStamp As String = String.Empty
@@ -257,7 +256,6 @@ Public Class frmVulnerabilitiesReports
                 ' collection has to run before export or e-mail.
                 _sVSelectionInfoObject.EnumeratedSharedFolderList = objReport.varEnumeratedSharedFoldersList
 
-                'TFS ID Bug: 193
                 txtCurrentlyProcessedFolderName.Visible = False
 
                 txtStatus.Text = "Loading data..."
