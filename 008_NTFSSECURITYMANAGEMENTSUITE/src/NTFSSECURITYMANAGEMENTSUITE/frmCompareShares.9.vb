@@ -25,7 +25,6 @@ Partial Public Class frmCompareShares
 
 
     'Checks how many servers are selected in the treeview
-    'Written for the bug PC-1921
     Public Function EnumerateAndValidateHostSelection(ByRef objTreeview As TreeView, ByRef blnHasRootNode As Boolean) As Boolean
         On Error GoTo ErrorHandler
         Dim blnReturnValue As Boolean = False
@@ -55,7 +54,7 @@ Partial Public Class frmCompareShares
                         While Not rootNode Is Nothing
                             ' Reset for each node so one node's selection is not carried over to
                             ' the next.
-                            isSelected = False 'PC-4367
+                            isSelected = False
                             If objTreeview.CheckBoxes Then
                                 isSelected = rootNode.Checked
                             Else
@@ -71,7 +70,7 @@ Partial Public Class frmCompareShares
                         End While
                         rootNode = Nothing
                     End If
-                    isSelected = False 'PC-4367
+                    isSelected = False
                     If objTreeview.CheckBoxes Then
                         isSelected = sourceNode.Checked
                     Else
@@ -186,7 +185,6 @@ ErrorHandler:
         intID = Replace(NtfsSecurityReports.ReportHelpers.REPORT_ID, "Report", "")
         'only NTFS Manager is supportively expecting APS and below versions can only be updated to NTFS Manager V13.
         'To avoid Red Gaurd escaping for NTFS Auditor and NTFS Change AuditoR Enterprise version.
-        'PC-968 & PC-3158
         If intID > 220 Then
 
             Dim lstServerList As New List(Of String)
@@ -216,12 +214,12 @@ ErrorHandler:
         End If
 
     End Sub
-    'PC-2118 : Scanning shares after resolving share paths
+    'Scanning shares after resolving share paths
     Private Function AnyShareMissingStatus(ByRef ServerList As List(Of String), ByRef strTabName As String, ByRef DbName As String, ByVal ResName As String) As Boolean
         Dim blnMissing As Boolean = False
         Dim strQuery As String = String.Empty
         Dim strServer As String = String.Empty
-        'PC-5442, do not convert FQDN names into Netbios
+        'do not convert FQDN names into Netbios
         Dim strReportName As String = Mid(strTabName, InStr(strTabName, "-") + 1)
 
         If ServerList.Count > 0 Then
@@ -229,7 +227,7 @@ ErrorHandler:
                 ResName = String.Empty
             End If
             For Each sServerItem As String In ServerList
-                'PC-3571, share name validation
+                'share name validation
                 'In the case of SQL
                 If InStr(sServerItem, "\") <> 0 Then
                     strServer = Mid(sServerItem, InStr(sServerItem, "\") + 1)
@@ -253,11 +251,10 @@ ErrorHandler:
 
         Return blnMissing
     End Function
-    'Start the collection process for PC-180
+    'Start the collection process
     'All new shares present in dictionary will be collected
     Private Sub CollectShareFolders(ByVal ServerList As List(Of String), ByVal IsRefreshEnumeration As Boolean)
         Dim Obj As NTFSChangeAuditorAnalyser.Enumerator = Nothing
-        'PC-3308
         Dim s As String() = Nothing
         Dim oCred As New List(Of NTFSSecurityManagementSuiteCommon.DomainUserNameandPasswordInfo)
         Try
@@ -350,7 +347,7 @@ ErrorHandler:
                     If colSharedFoldersInfo Is Nothing Then
                         colSharedFoldersInfo = New Collection
                     End If
-                    'for PC-3945, already passing objAccount.SharePath as ByRef
+                    'already passing objAccount.SharePath as ByRef
                     Call AddShareToTreeview(objAccount.SharePath, objAccount.DomainName)
                 Next
             End If
@@ -428,7 +425,7 @@ ErrorHandler:
         Return strDomianName
     End Function
     'not in use
-    'PC-3228 - function to load the saved share profiles
+    'function to load the saved share profiles
     Private Sub LoadSavedShareProfiles(ByRef tvwProfiles As TreeView, Optional ByVal blnClearExisting As Boolean = False)
         Dim EnumerationProfiles As New List(Of String)
         Dim CountProfiles As Integer = 0
@@ -440,7 +437,7 @@ ErrorHandler:
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         Try
             'If no profiles are available add just the ROOT and SUB NODES of PROFILES(SCAN PROFILES and add new profile nodes)
-            ''this method only opens the database and looks for the existing enumeration profiles.PC-1824
+            ''this method only opens the database and looks for the existing enumeration profiles.
             If blnClearExisting Then
                 ' If "SCAN SHARE" does not exist yet, this lookup returns Nothing and the Clear
                 ' call raises. The error is logged and the tree is left unchanged.
@@ -450,19 +447,16 @@ ErrorHandler:
                 If EnumerationProfiles.Count > 0 Then
                     'make a sub node named SCANS PROFILES under the root node which helps to save the profile
                     If Not tvwProfiles.Nodes.ContainsKey("SCAN SHARE") Then
-                        'RM-79
                         tvwProfiles.Nodes().Add("SCAN SHARE", "Scan Profiles (Shares)")
                         tvwProfiles.Nodes("SCAN SHARE").ImageKey = "dots"
                         tvwProfiles.Nodes("SCAN SHARE").SelectedImageKey = "dots"
-                        tvwProfiles.Nodes("SCAN SHARE").NodeFont = New Font("Tahoma", 8, FontStyle.Bold) 'PC-987
-                        'RM-78
+                        tvwProfiles.Nodes("SCAN SHARE").NodeFont = New Font("Tahoma", 8, FontStyle.Bold)
                         tvwProfiles.Nodes("SCAN SHARE").Text &= String.Empty
                     End If
                     'make a node for each profile saved within  SCANS PROFILES
                     '{ProfileName}
                     For Each prfname In EnumerationProfiles
                         If tvwProfiles.Nodes.ContainsKey("SCAN SHARE") Then
-                            'RM-79
                             domainnodeIcon = tvwProfiles.Nodes("SCAN SHARE").Nodes.Add("ShareList", prfname)
                             domainnodeIcon.ImageKey = "ShareList"
                         End If
@@ -483,12 +477,10 @@ ErrorHandler:
                 End If
             Else
                 'TO MAKE SUB NODES
-                'RM-79
                 domainnodeIcon = tvwProfiles.Nodes().Add("SCAN SHARE", "Scan Profiles (Shares)")
                 domainnodeIcon.ImageKey = "dots"
                 domainnodeIcon.SelectedImageKey = "dots"
-                domainnodeIcon.NodeFont = New Font("Tahoma", 8, FontStyle.Bold) 'PC-987
-                'RM-78
+                domainnodeIcon.NodeFont = New Font("Tahoma", 8, FontStyle.Bold)
                 domainnodeIcon.Text &= String.Empty
 
                 ' This replaces the Tahoma bold font set just above with the default control font
