@@ -258,7 +258,6 @@ Partial Public Class FrmCopyPermissionsWizard
                 ' another.
                 strTaskName = "<New search(unsaved)>"
             End If
-            ''changes for bug[1-7C2VR]
 
             strRuleName = FilterTextBox.Text.Trim()
 
