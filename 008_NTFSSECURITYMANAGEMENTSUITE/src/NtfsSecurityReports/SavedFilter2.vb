@@ -350,7 +350,7 @@ Friend Class SavedFilter2
 
                 blnSuccess = True
             Else
-                'STV: Task 591830 - open SQLConnection and check for the existence of Saved Filter tables
+                'open SQLConnection and check for the existence of Saved Filter tables
 
                 If OpenSQLConnectionEx(SQLDBName, sqlCon, "", "") = True Then
                     'check if the table exists
@@ -542,7 +542,7 @@ Friend Class SavedFilter2
                 CloseSQLConnection(sqlConn, False)
             End If
 
-            'STV: Task 591080-release memory used
+            'release memory used
 
             If objADOReturn IsNot Nothing Then
                 objADOReturn = Nothing
@@ -591,7 +591,7 @@ Friend Class SavedFilter2
                     blnSuccess = True
                 End If
             Else
-                'STV: Task 591830 - open SQlConnection and delete the saved filter
+                'open SQlConnection and delete the saved filter
                 If OpenSQLConnectionEx(SQLDBName, sqlConn, "", "") = True Then
                     strWhereClause = " and [Report ID] = " & Quotes(strReportID.ToString)
 
@@ -614,7 +614,7 @@ Friend Class SavedFilter2
                 CloseSQLConnection(sqlConn, False)
             End If
 
-            'STV: Task 591080-release memory used
+            'release memory used
 
             If objADOConnection IsNot Nothing Then
                 objADOConnection = Nothing
