@@ -59,7 +59,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				}
 
 				string netbiosComputerName = string.Empty;
-				if (!mGlob.GB_FullVersion && ReportHelpers.GetComputerNameFromUncPath(strPath, ref strComputerName))
+				if (!mGlob.GB_FullVersion && mGlob.GetComputerNameFromUncPath(strPath, ref strComputerName))
 				{
 					// Fills domainName and netbiosComputerName. On failure, response may carry error
 					// details for the message below.

@@ -59,7 +59,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				// Both operands of the non-short-circuit & are always evaluated, so
 				// GetComputerNameFromUncPath runs and fills sComputerName even when GB_FullVersion
 				// is true. The domain checks inside this branch apply only when it is false.
-				if (!NTFSSecurityManagementSuiteCommon.mGlob.GB_FullVersion & NtfsSecurityReports.ReportHelpers.GetComputerNameFromUncPath(sFolderPath, ref sComputerName))
+				if (!NTFSSecurityManagementSuiteCommon.mGlob.GB_FullVersion & NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(sFolderPath, ref sComputerName))
 				{
 					// Outside the full version, a path is refused when its computer's domain
 					// cannot be resolved or resolves to an empty name.

@@ -584,7 +584,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
                         }
                         else
                         {
-                            if (!NTFSSecurityManagementSuiteCommon.mGlob.GB_FullVersion && NtfsSecurityReports.ReportHelpers.GetComputerNameFromUncPath(LsPath, ref LscomputerName))
+                            if (!NTFSSecurityManagementSuiteCommon.mGlob.GB_FullVersion && NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(LsPath, ref LscomputerName))
                             {
                                 // A failed lookup returns false, and objErr may then carry the
                                 // error details. An empty domain after a successful lookup is also
