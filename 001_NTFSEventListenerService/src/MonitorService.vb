@@ -30,8 +30,8 @@ Public Class MonitorService
     Public Sub Logout() Implements IMonitorService.Logout
         callback = OperationContext.Current.GetCallbackChannel(Of Channel.IMonitorServiceCallback)()
 
-        If callback IsNot Nothing Then
-            ' This clears the shared client even when another session logged in later.
+        If callback IsNot Nothing AndAlso Channel.Operations.ListenerStatusInfo.WCFClient Is callback Then
+            ' This clears the shared client only when it still belongs to this session.
             Channel.Operations.ListenerStatusInfo.WCFClient = Nothing
         End If
     End Sub
