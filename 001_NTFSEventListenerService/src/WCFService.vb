@@ -26,10 +26,12 @@ Public Class WCFService
         Dim strError As String = String.Empty
         Try
             ' Any existing host is released first so HostService can be called again. Close throws
-            ' on a faulted host, so a faulted one is only dropped.
+            ' on a faulted host, so a faulted one is aborted instead.
             If m_ServiceHost IsNot Nothing Then
                 If (m_ServiceHost.State <> CommunicationState.Faulted) Then
                     m_ServiceHost.Close()
+                Else
+                    m_ServiceHost.Abort()
                 End If
                 m_ServiceHost = Nothing
             End If
@@ -71,6 +73,8 @@ Public Class WCFService
             If m_ServiceHost IsNot Nothing Then
                 If (m_ServiceHost.State <> CommunicationState.Faulted) Then
                     m_ServiceHost.Close()
+                Else
+                    m_ServiceHost.Abort()
                 End If
                 m_ServiceHost = Nothing
             End If
