@@ -51,7 +51,7 @@ Public Class FennodexProgressControl
                 Me.m_lastPercent = Me.m_Value * 2
                 My.Forms.frmManagerExport.fennodexProgBar.Refresh()
             End If
-            If Me.m_Value = 25 Then
+            If Me.m_Value >= 25 Then
                 ' White text stays readable once the blue fill reaches the middle cell.
                 My.Forms.frmManagerExport.fennodexProgBar.Rows(0).Cells(25).Style.ForeColor = Color.White
             End If
