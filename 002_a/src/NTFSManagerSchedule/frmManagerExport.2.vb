@@ -67,11 +67,13 @@ Partial Class frmManagerExport
                 objConn.Close()
             End If
         Catch ex As Exception
-            ' The error is logged and swallowed, so the caller cannot tell a failure from a task
-            ' with no rows. The list may be partly filled, and the flags keep whatever they held
-            ' before the failure.
+            ' The error is logged and passed on to the caller. The list may be partly filled, and
+            ' the flags keep whatever they held before the failure.
             WriteToLogFile(ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), Err.Number, Err.Description, "Schedule", "PrepareSharedFoldersforRevoke", Nothing)
+            Throw
         Finally
+            If objRecset IsNot Nothing AndAlso objRecset.State Then objRecset.Close()
+            If objConn IsNot Nothing AndAlso objConn.State Then objConn.Close()
             objRecset = Nothing
             objConn = Nothing
         End Try
@@ -131,7 +133,10 @@ Partial Class frmManagerExport
             ' On failure the options already assigned from the current row stay set, and the rest
             ' keep the caller's values.
             WriteToLogFile(ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), Err.Number, Err.Description, "Schedule", "PrepareRevokeoptionsforRevoke", Nothing)
+            Throw
         Finally
+            If objRecset IsNot Nothing AndAlso objRecset.State Then objRecset.Close()
+            If objConn IsNot Nothing AndAlso objConn.State Then objConn.Close()
             objRecset = Nothing
             objConn = Nothing
         End Try
@@ -178,6 +183,8 @@ Partial Class frmManagerExport
         Catch ex As Exception
             WriteToLogFile(ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), Err.Number, Err.Description, "Schedule", "PrepareAccountsListforRevoke", Nothing)
         Finally
+            If objRecset IsNot Nothing AndAlso objRecset.State Then objRecset.Close()
+            If objConn IsNot Nothing AndAlso objConn.State Then objConn.Close()
             objRecset = Nothing
             objConn = Nothing
         End Try
@@ -224,6 +231,8 @@ Partial Class frmManagerExport
         Catch ex As Exception
             WriteToLogFile(ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), Err.Number, Err.Description, "Schedule", "PreparePermissionsListforRevoke", Nothing)
         Finally
+            If objRecset IsNot Nothing AndAlso objRecset.State Then objRecset.Close()
+            If objConn IsNot Nothing AndAlso objConn.State Then objConn.Close()
             objRecset = Nothing
             objConn = Nothing
         End Try
