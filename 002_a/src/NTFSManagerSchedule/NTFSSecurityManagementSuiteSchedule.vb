@@ -280,6 +280,8 @@ Partial Friend Class frmManagerExport
         Catch e As Exception
             Call WriteToLogFile(ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), vb.Err.Number, vb.Err.Description, "Schedule", "PrepareRevokeSharedFoldersList", Nothing)
         Finally
+            If bOpenRecordSet IsNot Nothing AndAlso bOpenRecordSet.State <> 0 Then bOpenRecordSet.Close()
+            If bOpenConnection IsNot Nothing AndAlso bOpenConnection.State <> 0 Then bOpenConnection.Close()
             bOpenRecordSet = Nothing
             bOpenConnection = Nothing
         End Try
@@ -340,6 +342,8 @@ Partial Friend Class frmManagerExport
         Catch e As Exception
             Call WriteToLogFile(ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), vb.Err.Number, vb.Err.Description, "Schedule", "PrepareSharedFoldersList", Nothing)
         Finally
+            If bOpenRecordSet IsNot Nothing AndAlso bOpenRecordSet.State <> 0 Then bOpenRecordSet.Close()
+            If bOpenConnection IsNot Nothing AndAlso bOpenConnection.State <> 0 Then bOpenConnection.Close()
             bOpenRecordSet = Nothing
 
             bOpenConnection = Nothing
