@@ -50,6 +50,8 @@ Partial Friend Class frmManagerExport
             ' failure.
             WriteToLogFile(ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), Err.Number, Err.Description, "Schedule", "PrepareApplyontoforReplace", Nothing)
         Finally
+            If OPRecordSet IsNot Nothing AndAlso OPRecordSet.State Then OPRecordSet.Close()
+            If OPConn IsNot Nothing AndAlso OPConn.State Then OPConn.Close()
             OPRecordSet = Nothing
             OPConn = Nothing
         End Try
@@ -97,6 +99,8 @@ Partial Friend Class frmManagerExport
         Catch ex As Exception
             WriteToLogFile(ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), Err.Number, Err.Description, "Schedule", "PrepareSelectedEntriesforReplace", Nothing)
         Finally
+            If RPRecordSet IsNot Nothing AndAlso RPRecordSet.State Then RPRecordSet.Close()
+            If RPConn IsNot Nothing AndAlso RPConn.State Then RPConn.Close()
             RPRecordSet = Nothing
             RPConn = Nothing
         End Try
