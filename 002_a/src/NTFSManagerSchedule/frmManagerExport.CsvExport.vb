@@ -13,7 +13,7 @@ Partial Friend Class frmManagerExport
     ' CALLER:           none
     ' CALLS:            none
     ' PARAMETERS:       reportitle - file name, Filepath - target folder, objtable - data to write
-    ' RETURNS:          False
+    ' RETURNS:          True on success, False on failure
 
     Public Function ExportasCSVUsingdatatable(ByVal reportitle As String, ByVal Filepath As String, ByVal objtable As DataTable) As Boolean
         Dim strDirectoryName As String = String.Empty
@@ -58,8 +58,8 @@ Partial Friend Class frmManagerExport
                     For Each column In objtable.Columns
                         fieldName = fieldName & DoubleQuotes(column.ColumnName) + ","
                     Next
-                    ' Only the header loses its trailing comma; each data row keeps the one added
-                    ' after its last field.
+                    ' The header and each data row lose the trailing comma added after their last
+                    ' field.
                     If fieldName.EndsWith(",") = True Then
                         fieldName = fieldName.Remove(fieldName.Length - 1, 1)
                     End If
@@ -89,6 +89,9 @@ Partial Friend Class frmManagerExport
 
                             strRecord = strRecord & DoubleQuotes(ColumnData) & ","
                         Next
+                        If strRecord.EndsWith(",") = True Then
+                            strRecord = strRecord.Remove(strRecord.Length - 1, 1)
+                        End If
                         .WriteLine(strRecord)
 
                     Next
@@ -100,10 +103,11 @@ Partial Friend Class frmManagerExport
 
             'Closing the ouput file.
             FileClose(FileObj)
+            ExportasCSVUsingdatatable = True
 
         Catch exp As Exception
-            ' The function result is never assigned, so callers get False whether the export
-            ' succeeded or failed.
+            ' The function result stays unassigned here, so callers get False when the export
+            ' fails.
             WriteToLogFile(NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), Err.Number, Err.Description, "Schedule", "ExportasCSVUsingdatatable", "")
         End Try
 
@@ -148,7 +152,7 @@ Partial Friend Class frmManagerExport
             Next r
 
             ' Set the columns to the measured widths, at most half the grid width.
-            txt = .set_RowHeight(0)
+            txt = .get_RowHeight(0)
             For c = 1 To .Cols - 1
                 ' A capped column may wrap its text, so rows still at row 0's height are doubled.
                 ' Row 0 itself is left unchanged.
