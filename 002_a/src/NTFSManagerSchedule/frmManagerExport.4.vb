@@ -202,11 +202,25 @@ Partial Friend Class frmManagerExport
                 CloseRecordsetEx(rsSource)
             End If
         End If
+        If Not rsDestination Is Nothing Then
+            If BackEndDatabase = 0 Then
+                CloseRecordset(rsDestination, True)
+            Else
+                CloseRecordsetEx(rsDestination)
+            End If
+        End If
         If Not objmun Is Nothing Then
             If BackEndDatabase = 0 Then
                 CloseConnection(objmun)
             Else
                 CloseDBConnectionEx(objmun)
+            End If
+        End If
+        If Not objSecond Is Nothing Then
+            If BackEndDatabase = 0 Then
+                CloseConnection(objSecond)
+            Else
+                CloseDBConnectionEx(objSecond)
             End If
         End If
     End Sub
