@@ -48,6 +48,7 @@ Partial Friend Class frmManagerExport
             Lc_SQLTabName = NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "Info"
         End If
 
+        Try
         ' Copying starts only when both connections report open; otherwise no row is copied.
         If Lc_Con.State And Lc_Con1.State Then
 
@@ -65,12 +66,20 @@ Partial Friend Class frmManagerExport
             End If
             Lc_Con.Close()
         End If
+        Finally
+            If Lc_Rs.State Then
+                Lc_Rs.Close()
+            End If
+            If Lc_Con.State Then
+                Lc_Con.Close()
+            End If
 
         ' This is checked outside the copy block because this connection can be open even when the
         ' source one is not.
         If Lc_Con1.State Then
             Lc_Con1.Close()
         End If
+        End Try
 
         Lc_Con = Nothing
         Lc_Rs = Nothing
@@ -103,6 +112,7 @@ Partial Friend Class frmManagerExport
             Lc_SQLTabName = NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "Info"
         End If
 
+        Try
         If Lc_Con.State And Lc_Con1.State Then
 
             Lc_Rs = CreateSqlCommand(Lc_Con, "Select * from [" & Lc_SQLTabName & "tblRevokeManagerFolderSearch] where TaskName = ?", strTaskName).Execute()
@@ -118,10 +128,18 @@ Partial Friend Class frmManagerExport
             End If
             Lc_Con.Close()
         End If
+        Finally
+            If Lc_Rs.State Then
+                Lc_Rs.Close()
+            End If
+            If Lc_Con.State Then
+                Lc_Con.Close()
+            End If
 
         If Lc_Con1.State Then
             Lc_Con1.Close()
         End If
+        End Try
 
         Lc_Con = Nothing
         Lc_Rs = Nothing
@@ -154,6 +172,7 @@ Partial Friend Class frmManagerExport
         End If
 
 
+        Try
         If Lc_Con.State And Lc_Con1.State Then
 
             Lc_Rs = CreateSqlCommand(Lc_Con, "Select * from [" & Lc_SQLTabName & "tblManagerPermissions] where TaskName = ?", strTaskName).Execute()
@@ -166,10 +185,18 @@ Partial Friend Class frmManagerExport
             End If
             Lc_Con.Close()
         End If
+        Finally
+            If Lc_Rs.State Then
+                Lc_Rs.Close()
+            End If
+            If Lc_Con.State Then
+                Lc_Con.Close()
+            End If
 
         If Lc_Con1.State Then
             Lc_Con1.Close()
         End If
+        End Try
 
         Lc_Con = Nothing
         Lc_Rs = Nothing
@@ -201,6 +228,7 @@ Partial Friend Class frmManagerExport
             Lc_SQLTabName = NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "Info"
         End If
 
+        Try
         If Lc_Con.State And Lc_Con1.State Then
 
             Lc_Rs = CreateSqlCommand(Lc_Con, "Select * from [" & Lc_SQLTabName & "tblRevokeManagerOrphanedSIDs] where TaskName = ?", strTaskName).Execute()
@@ -213,10 +241,18 @@ Partial Friend Class frmManagerExport
             End If
             Lc_Con.Close()
         End If
+        Finally
+            If Lc_Rs.State Then
+                Lc_Rs.Close()
+            End If
+            If Lc_Con.State Then
+                Lc_Con.Close()
+            End If
 
         If Lc_Con1.State Then
             Lc_Con1.Close()
         End If
+        End Try
 
         Lc_Con = Nothing
         Lc_Rs = Nothing
