@@ -554,6 +554,7 @@ Label_Err:
                             objRS.MoveNext()
 
                         End While
+                        DropTaskSQLTables_test = True
 
 
                     End If
@@ -566,6 +567,8 @@ Label_Err:
         Catch ex As Exception
             ' Errors are written to the error log file and not rethrown.
             i.WriteToLogFile(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), Err.Number, Err.Description, "Schedule", "DropSQLTables", "")
+            Call mGlob.CloseRecordsetEx(objRS)
+            Call mGlob.CloseDBConnectionEx(ObjSession)
         End Try
     End Function
 
@@ -587,7 +590,7 @@ Label_Err:
 
             System.IO.File.Delete(FileName)
 
-            If (System.IO.File.Exists(Path)) Then
+            If (System.IO.File.Exists(FileName)) Then
                 Kill(FileName)
 
             End If
@@ -647,6 +650,7 @@ Label_Err:
                 End If
                 If Not Err.Number = 0 Then
                     Sr.WriteLine("Folder Path " & subdirectory & " resulted in error :" & Err.Description)
+                    Err.Clear()
                 End If
             Next
 
