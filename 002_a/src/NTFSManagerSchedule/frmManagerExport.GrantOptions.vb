@@ -62,6 +62,8 @@ Partial Friend Class frmManagerExport
             ' Err.Number and Err.Description carry the caught exception's details into the log.
             WriteToLogFile(ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), Err.Number, Err.Description, "Schedule", "PrepareAccountsList")
         Finally
+            CloseIfOpen(recordset)
+            CloseIfOpen(connection)
             recordset = Nothing
             connection = Nothing
 
@@ -112,6 +114,8 @@ Partial Friend Class frmManagerExport
         Catch ex As Exception
             WriteToLogFile(ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), Err.Number, Err.Description, "Schedule", "PreparePermissionsList")
         Finally
+            CloseIfOpen(recordset)
+            CloseIfOpen(connection)
             recordset = Nothing
             connection = Nothing
 
@@ -164,6 +168,8 @@ Partial Friend Class frmManagerExport
         Catch ex As Exception
             WriteToLogFile(ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), Err.Number, Err.Description, "Schedule", "PrepareAceType")
         Finally
+            CloseIfOpen(recordset)
+            CloseIfOpen(connection)
             recordset = Nothing
             connection = Nothing
 
@@ -217,6 +223,8 @@ Partial Friend Class frmManagerExport
         Catch ex As Exception
             WriteToLogFile(ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), Err.Number, Err.Description, "Schedule", "PrepareApplyonto")
         Finally
+            CloseIfOpen(recordset)
+            CloseIfOpen(connection)
             recordset = Nothing
             connection = Nothing
 
@@ -277,9 +285,18 @@ Partial Friend Class frmManagerExport
         Catch ex As Exception
             WriteToLogFile(ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), Err.Number, Err.Description, "Schedule", "PrepareApplyRules")
         Finally
+            CloseIfOpen(recordset)
+            CloseIfOpen(connection)
             recordset = Nothing
             connection = Nothing
 
+        End Try
+    End Sub
+
+    Private Shared Sub CloseIfOpen(ByVal adoObject As Object)
+        Try
+            If adoObject IsNot Nothing AndAlso adoObject.State <> 0 Then adoObject.Close()
+        Catch
         End Try
     End Sub
 
