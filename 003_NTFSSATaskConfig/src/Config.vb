@@ -38,7 +38,7 @@ Public Class SQLSettings
         Try
             'Check any of the parameter is NULL then throw exception
             If Not String.IsNullOrWhiteSpace(CLIInput) AndAlso Database <> "MDB" Then
-                If Database <> "SQL" OrElse String.IsNullOrEmpty(SQLServerName) OrElse String.IsNullOrEmpty(UserName) OrElse String.IsNullOrEmpty(Password) Then
+                If Database <> "SQL" OrElse String.IsNullOrEmpty(SQLServerName) OrElse (Not IsWindows AndAlso (String.IsNullOrEmpty(UserName) OrElse String.IsNullOrEmpty(Password))) Then
                     Exit Try
                 End If
                 ReturnValue = True
@@ -62,8 +62,8 @@ Public Class SQLSettings
 
     ''' <summary>
     ''' Values are taken by position after splitting on the switch names, so switches must appear as
-    ''' /FP /D /SRV /U /P /SQLAM. Fewer than six pieces throw, and the exception is logged and
-    ''' returns False.
+    ''' /FP /D /SRV /U /P /SQLAM. Outside MDB export, fewer than six pieces throw, and the exception
+    ''' is logged and returns False.
     ''' </summary>
     Public Function GetInputParamtersFromCLITenmp(ByVal InputCommandInput As String) As Boolean
         Dim ReturnValue As Boolean = False
@@ -92,10 +92,12 @@ Public Class SQLSettings
                 If MDBInputString.Length > 0 Then
                     Me.InputFilePath = MDBInputString(0)
                     Me.Database = MDBInputString(1).Trim
-                    Me.SQLServerName = MDBInputString(2).Trim
-                    Me.UserName = MDBInputString(3).Trim
-                    Me.Password = MDBInputString(4).Trim
-                    Me.IsWindows = CBool(MDBInputString(5).Trim)
+                    If MDBInputString.Length > 5 Then
+                        Me.SQLServerName = MDBInputString(2).Trim
+                        Me.UserName = MDBInputString(3).Trim
+                        Me.Password = MDBInputString(4).Trim
+                        Me.IsWindows = CBool(MDBInputString(5).Trim)
+                    End If
                     ReturnValue = True
                 Else
                     ReturnValue = False
@@ -153,11 +155,11 @@ Public Class SQLSettings
                 For Each item As String In InputString
                     ' Switch order matters: a value like "/SRVHOST" would also start with "S";
                     ' "SRV" and "SQLAM" are kept distinct only by their full prefixes. "D" and
-                    ' "FP" drop two characters, so "/D MDB" gives "MDB", but "/DMDB" gives "DB".
+                    ' "FP" drop their switch characters, so "/D MDB" and "/DMDB" both give "MDB".
                     If item.StartsWith("FP", StringComparison.InvariantCultureIgnoreCase) AndAlso item.Length > 2 Then
                         Me.InputFilePath = item.Remove(0, 2).Trim
                     ElseIf item.StartsWith("D", StringComparison.InvariantCultureIgnoreCase) AndAlso item.Length > 2 Then
-                        Me.Database = item.Remove(0, 2).Trim
+                        Me.Database = item.Remove(0, 1).Trim
                     ElseIf item.StartsWith("SRV", StringComparison.InvariantCultureIgnoreCase) AndAlso item.Length > 3 Then
                         Me.SQLServerName = item.Remove(0, 3).Trim
                     ElseIf item.StartsWith("U", StringComparison.InvariantCultureIgnoreCase) AndAlso item.Length > 1 Then
