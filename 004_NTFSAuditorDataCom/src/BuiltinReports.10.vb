@@ -369,6 +369,7 @@ Partial Public Class BuiltinReports
                 ' The keys are compared case-insensitively against strDCKey. The first match is
                 ' used.
                 If _DomainDCInfoDictionary.Count > 0 Then
+                    SyncLock (_DomainDCInfoDictionary)
                     For Each keyValue As KeyValuePair(Of String, DomainDCInfo) In _DomainDCInfoDictionary
                         If String.Equals(keyValue.Key, strDCKey, StringComparison.InvariantCultureIgnoreCase) Then
                             objDomainDC = keyValue.Value
@@ -376,6 +377,7 @@ Partial Public Class BuiltinReports
                             Exit For
                         End If
                     Next
+                    End SyncLock
                 End If
                 If Not IsNothing(objDomainDC) Then
                     strAccountDC = objDomainDC.DCName
@@ -384,7 +386,7 @@ Partial Public Class BuiltinReports
                     isHasRights = objDomainDC.IsHasRights
                 Else
 
-                    ' The lookup above runs outside this lock, so two threads can both miss and
+                    ' The lookup above releases this lock before discovery, so two threads can both miss and
                     ' both run discovery. The ContainsKey re-check below keeps the second Add from
                     ' throwing on a duplicate key.
                     SyncLock (_DomainDCInfoDictionary)
@@ -609,6 +611,7 @@ Partial Public Class BuiltinReports
             ' Without a domain name, objDomainDC stays Nothing and is passed that way to
             ' IsUserMemberOfGroup.
             If Not String.IsNullOrEmpty(strDomainName) Then
+                SyncLock (_DomainDCInfoDictionary)
                 For Each keyValue As KeyValuePair(Of String, DomainDCInfo) In _DomainDCInfoDictionary
                     If String.Equals(keyValue.Key, strDomainName, StringComparison.InvariantCultureIgnoreCase) Then
                         objDomainDC = keyValue.Value
@@ -616,6 +619,7 @@ Partial Public Class BuiltinReports
                         Exit For
                     End If
                 Next
+                End SyncLock
                 If Not IsNothing(objDomainDC) Then
                     strAccountDC = objDomainDC.DCName
                     strUserName = objDomainDC.UserName
