@@ -46,12 +46,12 @@ Partial Public Class BuiltinReports
                 If mGlob.OpenRecordSet(objRecordset, "Select [Domain Name] from [tblservers1] where [Host Name]=" & Quotes(strServerName.ToUpper), objConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient) AndAlso Not objRecordset.Eof Then
                     strDomainName = objRecordset("Domain Name").Value
                 End If
-                mGlob.CloseRecordset(objRecordset, True)
             End If
-            mGlob.CloseConnection(objConnection)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetDomainNameFromServerName")
         Finally
+            mGlob.CloseRecordset(objRecordset, True)
+            mGlob.CloseConnection(objConnection)
             objConnection = Nothing
             objRecordset = Nothing
         End Try
@@ -325,7 +325,7 @@ Partial Public Class BuiltinReports
     ''Params:objAce as object
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
     Public Sub GetObjectNameToWhichACLApplies(ByVal objAce As FileSystemAccessRule, ByRef strAppliesTo As String)
-        ' Only InheritanceFlags is read. With no flags the result is "This folder only", and with
+        ' InheritanceFlags and the InheritOnly propagation flag are read. With no flags the result is "This folder only", and with
         ' ContainerInherit and ObjectInherit it is "This folder, subfolders and files".
         Dim blnThisObjectOnly As Boolean = False
         Dim blnSubObjectOnly As Boolean = False
@@ -335,7 +335,7 @@ Partial Public Class BuiltinReports
             ' The output is reset first, so an exception leaves a partial or empty string rather
             ' than the caller's old value.
             strAppliesTo = String.Empty
-            If objAce.InheritanceFlags And InheritanceFlags.None Then
+            If (objAce.PropagationFlags And PropagationFlags.InheritOnly) = PropagationFlags.InheritOnly Then
                 blnThisObjectOnly = True
             End If
             If objAce.InheritanceFlags And InheritanceFlags.ContainerInherit Then
@@ -381,6 +381,8 @@ Partial Public Class BuiltinReports
                     End If
                 End If
             End If
+            ' An inherit-only rule starts with no "This folder" part, so its leading space is cut.
+            strAppliesTo = strAppliesTo.Trim()
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetObjectNameToWhichACLApplies")
         End Try
@@ -502,7 +504,7 @@ Partial Public Class BuiltinReports
                 WriteToLog(10, "Unknown Account-" & fsidin.ToString, "Built-in Reports", "TranslateAccountSid")
             Else
                 strgroupname = retval
-                strDomainName = cchdomainname
+                strDomainName = cchdomainname.Substring(0, domainLen)
             End If
             ' The account usage is mapped even when the name could not be resolved.
             GetSidUsage(eUse, strTypeAssignedFrom)
