@@ -609,6 +609,7 @@ Partial Public Class BuiltinReports
             sUserPath = Nothing
             AdminsgroupPath = Nothing
             TokenValueGroupPath = Nothing
+            If ds IsNot Nothing Then ds.Dispose()
             ds = Nothing
         End Try
 
@@ -656,6 +657,8 @@ Partial Public Class BuiltinReports
             End If
         Catch ex As System.Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetMembershipForLocalGroups")
+        Finally
+            If groupEntry IsNot Nothing Then groupEntry.Dispose()
         End Try
         GetMembershipForLocalGroupstestcode = isGroupval
     End Function
