@@ -121,6 +121,7 @@ Partial Public Class BuiltinReports
 
                 If lstDomainInfo.Count > 0 Then
 
+                    SyncLock lstDomainInfo
                     For Each kvpFind As KeyValuePair(Of String, DomainDCInfo) In lstDomainInfo
                         If String.Equals(kvpFind.Key, effectiveDomain, StringComparison.InvariantCultureIgnoreCase) Then
                             domaininfo = kvpFind.Value
@@ -128,6 +129,7 @@ Partial Public Class BuiltinReports
                             Exit For
                         End If
                     Next
+                    End SyncLock
                 End If
 
                 If Not IsNothing(domaininfo) Then
@@ -147,7 +149,7 @@ Partial Public Class BuiltinReports
                         If explicitDomainControllerName = String.Empty Then
                             WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "ProcessUserAndGroupsFromAceList")
                         Else
-                            ' The first lookup ran outside the lock, so another thread may have
+                            ' The first lookup released the lock before this one, so another thread may have
                             ' added this domain in the meantime. This check keeps Dictionary.Add
                             ' from throwing on a duplicate key. Keys are stored upper-cased and
                             ' the search above ignores case, so either spelling finds the entry.
@@ -155,7 +157,7 @@ Partial Public Class BuiltinReports
                                 Dim domaininfonew As New DomainDCInfo
                                 domaininfonew.DomainName = effectiveDomain
                                 domaininfonew.DCName = explicitDomainControllerName
-                                domaininfonew.UserName = strAcctFriendlyName
+                                domaininfonew.UserName = strUserName
                                 domaininfonew.Password = strPassword
                                 domaininfonew.IsHasRights = isUserHasRights
                                 domaininfonew.ServerName = serverName
@@ -425,6 +427,7 @@ Partial Public Class BuiltinReports
 
                     If lstDomainInfo.Count > 0 Then
 
+                        SyncLock lstDomainInfo
                         For Each kvpFind As KeyValuePair(Of String, DomainDCInfo) In lstDomainInfo
                             If String.Equals(kvpFind.Key, effectiveDomain, StringComparison.InvariantCultureIgnoreCase) Then
                                 domaininfo = kvpFind.Value
@@ -432,6 +435,7 @@ Partial Public Class BuiltinReports
                                 Exit For
                             End If
                         Next
+                        End SyncLock
                     End If
 
                     ' These variables live outside the loop. Resetting them keeps the previous
@@ -454,7 +458,7 @@ Partial Public Class BuiltinReports
                                     Dim domaininfonew As New DomainDCInfo
                                     domaininfonew.DomainName = effectiveDomain
                                     domaininfonew.DCName = explicitDomainControllerName
-                                    domaininfonew.UserName = strAcctFriendlyName
+                                    domaininfonew.UserName = strUserName
                                     domaininfonew.Password = strPassword
                                     domaininfonew.IsHasRights = isUserHasRights
                                     domaininfonew.ServerName = strtServerName
@@ -750,6 +754,7 @@ Partial Public Class BuiltinReports
 
         If objMembers IsNot Nothing Then
             For Each objMember In objMembers
+                If adsPerformanceAnalyzeruser IsNot Nothing Then adsPerformanceAnalyzeruser.Dispose()
                 adsPerformanceAnalyzeruser = New DirectoryEntry(objMember)
                 If adsPerformanceAnalyzeruser.SchemaClassName() = "Group" Then
                     userDomain = Trim(userDomain.Replace(GroupProvider, ""))
@@ -785,6 +790,9 @@ Partial Public Class BuiltinReports
                 End If
             Next
         End If
+
+        If adsPerformanceAnalyzeruser IsNot Nothing Then adsPerformanceAnalyzeruser.Dispose()
+        If domainGroup IsNot Nothing Then domainGroup.Dispose()
 
         CheckUserMembershipInDCgroup = bolAuthenticated
     End Function
