@@ -435,7 +435,7 @@ Partial Public Class BuiltinReports
                         ' "Permissions: Read, Write" becomes "Read, Write" after Trim.
                         strPermissions = Trim(arrFields(1).Substring(12))
                     End If
-                    If arrFields(2).Contains("Trustee:") Then
+                    If arrFields.Length > 2 AndAlso arrFields(2).Contains("Trustee:") Then
                         ' Substring(8) skips the 8 characters of "Trustee:", so "Trustee: Admins"
                         ' becomes "Admins" after Trim.
                         strTrustee = Trim(arrFields(2).Substring(8))
