@@ -147,8 +147,9 @@ Partial Public Class BuiltinReports
 
         Dim bln_Result As Boolean = False
         Dim enumValue As Integer
-        Dim userDirectoryEntry As DirectoryServices.DirectoryEntry
-        Dim userDirectorySearcher As DirectoryServices.DirectorySearcher
+        Dim userDirectoryEntry As DirectoryServices.DirectoryEntry = Nothing
+        Dim userDirectorySearcher As DirectoryServices.DirectorySearcher = Nothing
+        Dim searchResults As DirectoryServices.SearchResultCollection = Nothing
         Dim searchResult As DirectoryServices.SearchResult
         Dim strSAMName As String = String.Empty
         Dim strOutPut As String = String.Empty
@@ -181,7 +182,8 @@ Partial Public Class BuiltinReports
                 userDirectorySearcher.SizeLimit = 0
                 ' Search through the member attribute.
                 userDirectorySearcher.AttributeScopeQuery = "member"
-                For Each searchResult In userDirectorySearcher.FindAll
+                searchResults = userDirectorySearcher.FindAll
+                For Each searchResult In searchResults
                     strSAMName = ""
                     GetGroupTypeFromPath(searchResult.Path, enumValue)
                     ' Groups whose type comes back as 2 are neither tested nor descended into.
@@ -205,7 +207,9 @@ Partial Public Class BuiltinReports
                         If bln_Result Then
                             Exit For
                         End If
-                        strGroupPath = strGroupPath.Replace("->" & strSAMName, "")
+                        If Not (strSAMName = "") AndAlso strGroupPath.EndsWith("->" & strSAMName, StringComparison.Ordinal) Then
+                            strGroupPath = strGroupPath.Substring(0, strGroupPath.Length - strSAMName.Length - 2)
+                        End If
                     End If
                 Next
             End If
@@ -214,6 +218,9 @@ Partial Public Class BuiltinReports
             ' reads as not a member.
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "FilterOnlyGroupsFromGivenGroup")
         Finally
+            If searchResults IsNot Nothing Then searchResults.Dispose()
+            If userDirectorySearcher IsNot Nothing Then userDirectorySearcher.Dispose()
+            If userDirectoryEntry IsNot Nothing Then userDirectoryEntry.Dispose()
         End Try
         Return bln_Result
     End Function
@@ -406,6 +413,7 @@ Partial Public Class BuiltinReports
 
                     If mGlob.OpenRecordSet(ADOrs, strQuery, ADOcn, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient) Then
                         'Looping for getting accounts
+                        Try
                         While Not (ADOrs.Eof)
                             If Not dictAccounts.ContainsKey(ADOrs("Account Name").value) Then
                                 listForFilterentries = New List(Of String)
@@ -415,6 +423,9 @@ Partial Public Class BuiltinReports
                             End If
                             ADOrs.movenext()
                         End While
+                        Catch exRead As Exception
+                            WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetSelectedAccounts")
+                        End Try
                     End If
                     mGlob.CloseRecordset(ADOrs, True)
                 End If
@@ -435,6 +446,7 @@ Partial Public Class BuiltinReports
 
                     If mGlob.OpenRecordsetEx(ADOcn, ADOrs, strQuery) Then
                         'Looping for getting accounts
+                        Try
                         While Not (ADOrs.Eof)
                             If Not dictAccounts.ContainsKey(ADOrs("Account Name").value) Then
                                 listForSinglEntries = New List(Of String)
@@ -445,6 +457,9 @@ Partial Public Class BuiltinReports
 
                             ADOrs.movenext()
                         End While
+                        Catch exRead As Exception
+                            WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetSelectedAccounts")
+                        End Try
                     End If
 
                     mGlob.CloseRecordsetEx(ADOrs)
