@@ -104,17 +104,19 @@ Partial Public Class BuiltinReports
 
                     ' Cache keys are upper-cased domain names. The case-insensitive compare lets
                     ' any casing of strDomainName match.
-                    If serverDCInfo.Count > 0 Then
-                        For Each item As KeyValuePair(Of String, DomainDCInfo) In serverDCInfo
-                            If String.Equals(item.Key, strDomainName, StringComparison.InvariantCultureIgnoreCase) Then
-                                objDomainController = item.Value
-                                ' The cached entry is a shared object, so this assignment changes
-                                ' ServerName for every later reader of the same domain.
-                                objDomainController.ServerName = assignedServer
-                                Exit For
-                            End If
-                        Next
-                    End If
+                    SyncLock serverDCInfo
+                        If serverDCInfo.Count > 0 Then
+                            For Each item As KeyValuePair(Of String, DomainDCInfo) In serverDCInfo
+                                If String.Equals(item.Key, strDomainName, StringComparison.InvariantCultureIgnoreCase) Then
+                                    objDomainController = item.Value
+                                    ' The cached entry is a shared object, so this assignment changes
+                                    ' ServerName for every later reader of the same domain.
+                                    objDomainController.ServerName = assignedServer
+                                    Exit For
+                                End If
+                            Next
+                        End If
+                    End SyncLock
 
                     If Not IsNothing(objDomainController) Then
                         strDomainControllerName = objDomainController.DCName
@@ -168,10 +170,9 @@ Partial Public Class BuiltinReports
                         GetUserADsPath(strSIDName, strUserStatus, strSIDDomain, strDomainControllerName, strDomainUsername, strDomainPassword, blnIsHasRights)
 
                         If Not String.IsNullOrEmpty(strUserStatus) Then
-                            ' This tests the class-level blnHasRights, not the local
-                            ' blnIsHasRights from the domain controller lookup. When it is set,
-                            ' the status object gets no credentials.
-                            If blnHasRights Then
+                            ' This tests the local blnIsHasRights from the domain controller
+                            ' lookup. When it is set, the status object gets no credentials.
+                            If blnIsHasRights Then
                                 objAccountStatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(strUserStatus, "", "", False)
                             Else
                                 objAccountStatus = New NTFSSecurityManagementSuiteCommon.AccountObjectStatus(strUserStatus, strDomainUsername, strDomainPassword, False)
@@ -312,15 +313,17 @@ Partial Public Class BuiltinReports
                     End If
                     objDomainController = Nothing
                     'check domainController is already visited for assigndServer
-                    If serverDCInfo.Count > 0 Then
-                        For Each item As KeyValuePair(Of String, DomainDCInfo) In serverDCInfo
-                            If String.Equals(item.Key, strDomainName, StringComparison.InvariantCultureIgnoreCase) Then
-                                objDomainController = item.Value
-                                objDomainController.ServerName = assignedServer
-                                Exit For
-                            End If
-                        Next
-                    End If
+                    SyncLock serverDCInfo
+                        If serverDCInfo.Count > 0 Then
+                            For Each item As KeyValuePair(Of String, DomainDCInfo) In serverDCInfo
+                                If String.Equals(item.Key, strDomainName, StringComparison.InvariantCultureIgnoreCase) Then
+                                    objDomainController = item.Value
+                                    objDomainController.ServerName = assignedServer
+                                    Exit For
+                                End If
+                            Next
+                        End If
+                    End SyncLock
                     'store DC name and username and password for assigned Domain Name
                     If IsNothing(objDomainController) Then
                         strDomainControllerName = String.Empty
@@ -609,14 +612,16 @@ Partial Public Class BuiltinReports
 
                     Dim DomainCDs As DomainDCInfo = Nothing
                     If Not IsNothing(serverDCInfo) AndAlso serverDCInfo.Count > 0 Then
-                        For Each item As KeyValuePair(Of String, DomainDCInfo) In serverDCInfo
-                            ' Here the cache is keyed by server name, in the same dictionary that
-                            ' holds the domain-keyed entries.
-                            If String.Equals(item.Key, Server, StringComparison.InvariantCultureIgnoreCase) Then
-                                DomainCDs = item.Value
-                                Exit For
-                            End If
-                        Next
+                        SyncLock serverDCInfo
+                            For Each item As KeyValuePair(Of String, DomainDCInfo) In serverDCInfo
+                                ' Here the cache is keyed by server name, in the same dictionary that
+                                ' holds the domain-keyed entries.
+                                If String.Equals(item.Key, Server, StringComparison.InvariantCultureIgnoreCase) Then
+                                    DomainCDs = item.Value
+                                    Exit For
+                                End If
+                            Next
+                        End SyncLock
                     End If
 
 
@@ -632,11 +637,13 @@ Partial Public Class BuiltinReports
                         If (AssignedDomainController = String.Empty) Then
                             WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "StoreEffectivePermissionForUser")
                         Else
-                            If Not serverDCInfo.ContainsKey(Server.ToUpper) Then
-                                ' Caches strUserName, strPassword and blnHasRights as they stand
-                                ' after discovery. ServerName is not set on this entry.
-                                serverDCInfo.Add(Server.ToUpper(), New DomainDCInfo With {.DomainName = Server, .DCName = AssignedDomainController, .UserName = strUserName, .Password = strPassword, .IsHasRights = blnHasRights})
-                            End If
+                            SyncLock serverDCInfo
+                                If Not serverDCInfo.ContainsKey(Server.ToUpper) Then
+                                    ' Caches strUserName, strPassword and blnHasRights as they stand
+                                    ' after discovery. ServerName is not set on this entry.
+                                    serverDCInfo.Add(Server.ToUpper(), New DomainDCInfo With {.DomainName = Server, .DCName = AssignedDomainController, .UserName = strUserName, .Password = strPassword, .IsHasRights = blnHasRights})
+                                End If
+                            End SyncLock
                         End If
                     End If
                 End If
