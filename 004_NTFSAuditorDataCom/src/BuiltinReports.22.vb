@@ -204,7 +204,7 @@ Partial Public Class BuiltinReports
         Try
             ' The test is on the end of the SID text. A Nothing SID throws, is logged, and returns
             ' False.
-            If usersid.EndsWith("501") Or usersid.EndsWith("514") Then
+            If usersid.EndsWith("-501") Or usersid.EndsWith("-514") Then
                 IsGuest = True
             End If
         Catch ex As Exception
@@ -440,7 +440,6 @@ Partial Public Class BuiltinReports
                 End If
             Else
                 Offset1 = 0
-                RetVal = NetGroupGetUsers(ServerName, GroupName, 0, bufptr, -1, EntriesRead, TotalEntries, ResumeHandle)
                 If RetVal = 0 Then
                     For LoopIndex1 = 0 To EntriesRead - 1
                         CurrentPtr1 = New IntPtr(bufptr.ToInt64() + Offset1)
@@ -483,13 +482,13 @@ Partial Public Class BuiltinReports
         Dim LoopIndex1 As Integer
         Dim CurrentPtr1 As IntPtr
         Try
-            ' Level 0 with flag 1 also lists groups held indirectly, with a buffer preference of
-            ' 1024 bytes. Access denied (5) is retried once under the same two checks as the
+            ' Level 0 with flag 1 also lists groups held indirectly, with no limit on the buffer
+            ' size. Access denied (5) is retried once under the same two checks as the
             ' custom-group lookup.
-            RetVal = NetUserGetLocalGroups(Servername, username, 0, 1, bufptr, 1024, EntriesRead, TotalEntries)
+            RetVal = NetUserGetLocalGroups(Servername, username, 0, 1, bufptr, -1, EntriesRead, TotalEntries)
             If RetVal = 5 Then
                 If CheckSessionStatus(Servername, IsInteractive) AndAlso IsRegistryAccessAllowed(Servername, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") Then
-                    RetVal = NetUserGetLocalGroups(Servername, username, 0, 1, bufptr, 1024, EntriesRead, TotalEntries)
+                    RetVal = NetUserGetLocalGroups(Servername, username, 0, 1, bufptr, -1, EntriesRead, TotalEntries)
                     If RetVal = 0 Then
                         ' For "Users", any successful call counts as membership and the list is
                         ' not read.
@@ -514,7 +513,6 @@ Partial Public Class BuiltinReports
                     End If
                 End If
             Else
-                RetVal = NetUserGetLocalGroups(Servername, username, 0, 1, bufptr, 1024, EntriesRead, TotalEntries)
                 If RetVal = 0 Then
                     If tempgroupname = "Users" Then
                         IsMember = True
@@ -620,6 +618,9 @@ Partial Public Class BuiltinReports
             GroupPath = Nothing
             AdminPath = Nothing
             TempString = Nothing
+            If objGroup IsNot Nothing Then
+                objGroup.Dispose()
+            End If
             objGroup = Nothing
         End Try
         Return IsMember
@@ -722,11 +723,11 @@ Partial Public Class BuiltinReports
                 ' connection does not open or an exception is caught.
                 StoreFolderSecuritySQL = True
             End If
-            CloseSQLConnection(sqlConnection, True)
         Catch ex As Exception
             StoreFolderSecuritySQL = False
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFolderPropertiesInSQL")
         Finally
+            CloseSQLConnection(sqlConnection, True)
             sqlConnection = Nothing
             Value = Nothing
             Dupquery = Nothing
@@ -800,10 +801,10 @@ Partial Public Class BuiltinReports
                 ' caught.
                 result = True
             End If
-            CloseSQLConnection(sqlConnection, True)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFolderSecuritySQL")
         Finally
+            CloseSQLConnection(sqlConnection, True)
             sqlConnection = Nothing
             value = Nothing
             dupquery = Nothing
