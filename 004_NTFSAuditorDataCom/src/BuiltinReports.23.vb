@@ -50,6 +50,7 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             StoreFilePropertiesSQL = False
             Call WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFilePropertiesSQL")
+            Call CloseSQLConnection(objConnection, True)
         Finally
             objConnection = Nothing
             command = Nothing
@@ -80,11 +81,11 @@ Partial Public Class BuiltinReports
                 AddReportParameter(command, "@p3", strGetFolderDeatils)
                 AddReportParameter(command, "@p4", strusername)
                 AddReportParameter(command, "@p5", strAccesstype)
-                AddReportParameter(command, "@p6", strMembers)
-                AddReportParameter(command, "@p7", strMemberType)
-                AddReportParameter(command, "@p8", strSubGroupMembers)
-                AddReportParameter(command, "@p9", strAffectedFolderPath)
-                AddReportParameter(command, "@p10", strfullpath)
+                AddReportParameter(command, "@p6", strAccounttype)
+                AddReportParameter(command, "@p7", strinheritance)
+                AddReportParameter(command, "@p8", strMembers)
+                AddReportParameter(command, "@p9", strMemberType)
+                AddReportParameter(command, "@p10", strSubGroupMembers)
                 AddReportParameter(command, "@p11", strFileFolderPath)
                 command.ExecuteNonQuery()
                 If Err.Number <> 0 Then
@@ -97,6 +98,7 @@ Partial Public Class BuiltinReports
             Call CloseSQLConnection(SQLCon, True)
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFileSecuirtySQl")
+            Call CloseSQLConnection(SQLCon, True)
         Finally
             SQLCon = Nothing
             command = Nothing
@@ -118,7 +120,7 @@ Partial Public Class BuiltinReports
         Try
             Call GetLocationPath(strfullfolderpath, strGetFolderDeatils, False)
             strselectquery = "SELECT * FROM [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & " Where 1=2"
-            strinsquery = "Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & "([Host Name],[SecShareName],[SecFolderName],[SecFolderPath],[User/Group Name],[Effective Permissions],[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) values (" & Quotes(strServerName) & "," & Quotes(strShareName) & "," & Quotes(strFolderName) & "," & Quotes(strGetFolderDeatils) & "," & Quotes(strUserName) & "," & Quotes(strAccessType) & "," & Quotes(strMembers) & "," & Quotes(strMemberType) & "," & Quotes(strSubGroupMembers) & "," & Quotes(strAffectedFolderPath) & "," & Quotes(strfullpath) & "," & Quotes(strfullfolderpath) & ")"
+            strinsquery = "Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & "([Host Name],[SecShareName],[SecFolderName],[SecFolderPath],[User/Group Name],[Effective Permissions],[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) values (" & Quotes(strServerName) & "," & Quotes(strShareName) & "," & Quotes(strFolderName) & "," & Quotes(strGetFolderDeatils) & "," & Quotes(strUserName) & "," & Quotes(strAccessType) & "," & Quotes(strAccountType) & "," & Quotes(strInheritance) & "," & Quotes(strMembers) & "," & Quotes(strMemberType) & "," & Quotes(strSubGroupMembers) & "," & Quotes(strfullfolderpath) & ")"
             bulkins.Add(strinsquery)
             CreateFolderBulkInsertQuery = True
         Catch ex As Exception
@@ -149,6 +151,7 @@ Partial Public Class BuiltinReports
             Call CloseSQLConnection(SQLBulCon, True)
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, "Built-in Reports", "InsertBulkFolderSecuritySQL")
+            Call CloseSQLConnection(SQLBulCon, True)
         Finally
             SQLBulCon = Nothing
             BulkSqlCommand = Nothing
@@ -165,7 +168,7 @@ Partial Public Class BuiltinReports
         Try
             Call GetLocationPath(strfullfolderpath, strGetFolderDeatils, False)
             strselectquery = "SELECT * FROM [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & " Where 1=2"
-            strinsquery = "Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Effective Permissions] ,[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) values (" & Quotes(strServerName) & "," & Quotes(strShareName) & "," & Quotes(strFolderName) & "," & Quotes(strGetFolderDeatils) & "," & Quotes(strUserName) & "," & Quotes(strAccessType) & "," & Quotes(strMembers) & "," & Quotes(strMemberType) & "," & Quotes(strSubGroupMembers) & "," & Quotes(strAffectedFolderPath) & "," & Quotes(strfullpath) & "," & Quotes(strfullfolderpath) & ")"
+            strinsquery = "Insert into [" & ADConnectionManager.GetSQLDBName() & "].dbo." & strTableName & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Effective Permissions] ,[Account Type],[Type (Inherited & Explicit)],[Members],[Member Type],[Sub-Group Members],[FullFolderPath]) values (" & Quotes(strServerName) & "," & Quotes(strShareName) & "," & Quotes(strFolderName) & "," & Quotes(strGetFolderDeatils) & "," & Quotes(strUserName) & "," & Quotes(strAccessType) & "," & Quotes(strAccountType) & "," & Quotes(strInheritance) & "," & Quotes(strMembers) & "," & Quotes(strMemberType) & "," & Quotes(strSubGroupMembers) & "," & Quotes(strfullfolderpath) & ")"
             bulkins.Add(strinsquery)
             CreateFileSecBulkInsertQuery = True
         Catch ex As Exception
@@ -197,6 +200,7 @@ Partial Public Class BuiltinReports
             Call CloseSQLConnection(SQLCon, True)
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, "Built-in Reports", "InsertBulkFileSecurity")
+            Call CloseSQLConnection(SQLCon, True)
         Finally
             SQLCon = Nothing
             BulkSqlCommand = Nothing
