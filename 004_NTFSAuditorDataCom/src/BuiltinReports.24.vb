@@ -135,9 +135,9 @@ partacl:
 
 
         Catch ex As Exception
-            ' Error number 5 is logged with fixed text. Other errors are logged with their own
+            ' An access-denied error is logged with fixed text. Other errors are logged with their own
             ' description.
-            If Err.Number = 5 Then
+            If TypeOf ex Is UnauthorizedAccessException Then
                 WriteToLog(Err.Number, "Access is denied", "Built-in Reports", "GetFolderListedPermissions")
             Else
                 WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetFolderListedPermissions")
