@@ -504,11 +504,11 @@ Partial Public Class BuiltinReports
 
                             If Not hashsetCommPer.Contains("Full Control") Then
                                 hashsetCommPer.Add("Full Control")
-                                DidGrpHaveAllowPremission = True
                             End If
 
-                            If Not hashsetCommPer.Contains("Full Control") Then
-                                hashsetCommPer.Add("Full Control")
+                            If ar.IsInherited Then
+                                DidGrpHaveAllowPremission = True
+                            Else
                                 DidWellknownSidHaveAllowPremission = True
                             End If
                         End If
@@ -525,7 +525,7 @@ Partial Public Class BuiltinReports
                         Dim AllSamePerm As Boolean = False
                         Dim SpecialPermNotInList As List(Of String) = New List(Of String)
 
-                        Dim result As String() = sCommpermiss.Split(stringSeparators, StringSplitOptions.RemoveEmptyEntries)
+                        Dim result As String() = GetAceRights(ar.FileSystemRights).Split(stringSeparators, StringSplitOptions.RemoveEmptyEntries)
 
                         If IsArrayEmpty(result) = False Then
                             For Each s As String In result
@@ -623,7 +623,7 @@ Partial Public Class BuiltinReports
                         Dim AllSamePerm As Boolean = False
                         Dim SpecialPermNotInList As List(Of String) = New List(Of String)
 
-                        Dim result As String() = sCommpermiss.Split(stringSeparators, StringSplitOptions.RemoveEmptyEntries)
+                        Dim result As String() = GetAceRights(ar.FileSystemRights).Split(stringSeparators, StringSplitOptions.RemoveEmptyEntries)
                         If IsArrayEmpty(result) = False Then
                             For Each s As String In result
                                 If Not String.IsNullOrEmpty(s) Then
