@@ -448,6 +448,7 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             StoreSearchPropertiesInSQL = False
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreSearchPropertiesInSQL")
+            mFunctions.CloseSQLConnection(sqlConn, True)
         Finally
             sqlConn = Nothing
             sqlCmd = Nothing
