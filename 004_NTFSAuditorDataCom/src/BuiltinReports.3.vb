@@ -219,7 +219,7 @@ Partial Public Class BuiltinReports
 
             Return
         Catch ex As Exception
-            If Err.Number = 5 Then
+            If TypeOf ex Is UnauthorizedAccessException Then
                 WriteToLog(Err.Number, "Acess is denied", "Built-in Reports", "GetlistedSubfolderDACPermissionsforDACFolder")
             Else
                 WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetlistedSubfolderDACPermissionsforDACFolder")
@@ -330,7 +330,7 @@ Partial Public Class BuiltinReports
             End If
             Return
         Catch ex As Exception
-            If Err.Number = 5 Then
+            If TypeOf ex Is UnauthorizedAccessException Then
                 WriteToLog(Err.Number, "Acess is denied", "Built-in Reports", "GetlistedSubfolderDACPermissioonsISApplied")
             Else
                 WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetlistedSubfolderDACPermissioonsISApplied")
