@@ -52,16 +52,15 @@ Partial Public Class BuiltinReports
                                 colAccountSearchs.Add(rstAccountsList("Account Name").value, strDomainList)
                                 strDomainList = Nothing
 
+                            Else
+                                colAccountSearchs(rstAccountsList("Account Name").value).Add(rstAccountsList("ServerName").value)
                             End If
 
                             rstAccountsList.movenext()
                         Loop
                     End If
 
-                    CloseRecordset(rstAccountsList, True)
                 End If
-
-                CloseConnection(cmdAccountsList)
 
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
@@ -82,21 +81,28 @@ Partial Public Class BuiltinReports
                                 colAccountSearchs.Add(rstAccountsList("Account Name").value, strDomainlist2)
                                 strDomainlist2 = Nothing
 
+                            Else
+                                colAccountSearchs(rstAccountsList("Account Name").value).Add(rstAccountsList("ServerName").value)
                             End If
 
                             rstAccountsList.movenext()
                         Loop
                     End If
 
-                    CloseRecordsetEx(rstAccountsList)
                 End If
-
-                CloseDBConnectionEx(cmdAccountsList)
 
             End If
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetAccountsToSearch")
+        Finally
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                CloseRecordset(rstAccountsList, True)
+                CloseConnection(cmdAccountsList)
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+                CloseRecordsetEx(rstAccountsList)
+                CloseDBConnectionEx(cmdAccountsList)
+            End If
         End Try
 
         Return colAccountSearchs
@@ -290,10 +296,10 @@ Partial Public Class BuiltinReports
                 bInsertBulkFolderSecurityMSSQL = True
 
             End If
-            CloseSQLConnection(InsertQuery, True)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "InsertSearchBulkFolderSecuritySQL")
         Finally
+            CloseSQLConnection(InsertQuery, True)
             InsertQuery = Nothing
             cmdInsertQuery = Nothing
             strColumnData = Nothing
