@@ -167,10 +167,12 @@ Partial Public Class BuiltinReports
                             bInheritance = True
                         End If
                         Call CloseRecordset(objDBRecordSet, True)
+                        bRecordSetOpened = False
                     End If
                     ' The connection is closed whenever the local path is taken, even when opening
                     ' it failed, so CloseConnection must accept a connection that did not open.
                     CloseConnection(objDBConn)
+                    DbOpenSuccess = False
                 ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                     'Use collections to pass multiple rows of data 
                     Dim StoredBadAcelList As New List(Of String)
@@ -205,6 +207,8 @@ Partial Public Class BuiltinReports
             ' Errors are logged and not rethrown, so a failure while storing one row does not stop
             ' the caller's loop over further permissions.
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreSearchCompactedPermissions")
+            If bRecordSetOpened Then Call CloseRecordset(objDBRecordSet, True)
+            If DbOpenSuccess Then CloseConnection(objDBConn)
         End Try
     End Sub
 
@@ -259,6 +263,11 @@ Partial Public Class BuiltinReports
                             End If
                         End If
                     End If
+            End Select
+            PresentBaseInheritedPermissions.Clear()
+            ExtraPresentBaseInheiritedPermissions.Clear()
+            BaseAdvancePermission = String.Empty
+            Select Case InheritanceType
                 Case ALLOW_ONLY
                     If HoldingAdvancePerms.ContainsKey(strCurrentSID & "$AllowNI") Then
                         HoldingAdvancePerms.TryGetValue(strCurrentSID & "$AllowNI", BaseAdvancePermission)
@@ -422,6 +431,7 @@ Partial Public Class BuiltinReports
                         HoldingAdvancePerms.TryGetValue(strCurrentSID & ALLOW, BaseAdvancePermission)
                         If String.IsNullOrEmpty(BaseAdvancePermission) = False Then
                             SearchForEqualityPermissions(AdvancedPermissions, strCurrentSID, BaseAdvancePermission, PresentBaseInheritedPermissions, ExtraPresentBaseInheiritedPermissions)
+                            StoreAllItemsSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, PresentBaseInheritedPermissions, ExtraPresentBaseInheiritedPermissions, strCurrentSID, ALLOW_ONLY, YES, ObjectType)
                         End If
                     End If
                     ' The lists and the looked-up value are reset so the not-inherited lookup
@@ -433,6 +443,7 @@ Partial Public Class BuiltinReports
                         HoldingAdvancePerms.TryGetValue(strCurrentSID & "$AllowNI", BaseAdvancePermission)
                         If String.IsNullOrEmpty(BaseAdvancePermission) = False Then
                             SearchForEqualityPermissions(AdvancedPermissions, strCurrentSID, BaseAdvancePermission, PresentBaseInheritedPermissions, ExtraPresentBaseInheiritedPermissions)
+                            StoreAllItemsSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, PresentBaseInheritedPermissions, ExtraPresentBaseInheiritedPermissions, strCurrentSID, ALLOW_ONLY, NO, ObjectType)
                         End If
                     End If
                 Case DENY_ONLY
@@ -440,6 +451,7 @@ Partial Public Class BuiltinReports
                         HoldingAdvancePerms.TryGetValue(strCurrentSID & DENY, BaseAdvancePermission)
                         If String.IsNullOrEmpty(BaseAdvancePermission) = False Then
                             SearchForEqualityPermissions(AdvancedPermissions, strCurrentSID, BaseAdvancePermission, PresentBaseInheritedPermissions, ExtraPresentBaseInheiritedPermissions)
+                            StoreAllItemsSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, PresentBaseInheritedPermissions, ExtraPresentBaseInheiritedPermissions, strCurrentSID, DENY_ONLY, YES, ObjectType)
                         End If
                     End If
                     PresentBaseInheritedPermissions.Clear()
