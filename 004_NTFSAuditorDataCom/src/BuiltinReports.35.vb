@@ -75,6 +75,7 @@ Partial Public Class BuiltinReports
         Dim ldtDatatableColumn As DataRow
         Dim strCSVLine As String = String.Empty
         ldtDatatableColumn = Nothing
+        Dim lintRowsBefore As Integer = -1
         Dim dt_Temp As New DataTable()
 
         Try
@@ -91,6 +92,7 @@ Partial Public Class BuiltinReports
                 dtCSVSource.Columns.Add("Permissions", GetType(String))
                 dtCSVSource.Columns.Add("Apply To", GetType(String))
             End If
+            lintRowsBefore = dtCSVSource.Rows.Count
             Using lfs As New FileStream(pstrCSVFilePath, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                 Using objread As New StreamReader(lfs)
                     objread.DiscardBufferedData()
@@ -117,6 +119,7 @@ Partial Public Class BuiltinReports
             Dim path As String = CurrentPath("") & "\" & "temporary.csv"
             File.WriteAllText(path, strCSVLine)
             lstrLines = System.IO.File.ReadAllLines(path)
+            File.Delete(path)
 
             Dim strcheck1 As String = lstrLines(0)
             Dim strcheck2 As String = lstrLines(2)
@@ -131,6 +134,7 @@ Partial Public Class BuiltinReports
 
                     Dim strUserNames As String = String.Empty
                     Dim strUN0 As String() = Nothing
+                    Dim lintFirstRow As Integer = 6
 
                     If lstrLines(5).ToString.Contains("User Name") Then
                         strUserNames = lstrLines(5).ToString
@@ -140,6 +144,7 @@ Partial Public Class BuiltinReports
                         Next
 
                     ElseIf lstrLines(4).ToString.Contains("User Name") Then
+                        lintFirstRow = 5
                         strUserNames = lstrLines(4).ToString
                         strUN0 = strUserNames.Split(New [Char]() {","c})
                         For Each colName As String In strUN0
@@ -147,14 +152,13 @@ Partial Public Class BuiltinReports
                         Next
 
                     End If
-                    For lintLoopIterator = 6 To lstrLines.Length - 1
+                    For lintLoopIterator = lintFirstRow To lstrLines.Length - 1
                         lstrFields = lstrLines(lintLoopIterator).Split(New [Char]() {","c})
                         ' If a line has more fields than there are header columns, assigning
                         ' ItemArray throws, and the Catch block rejects the whole file.
                         ldtDatatableColumn = dt_Temp.Rows.Add()
                         ldtDatatableColumn.ItemArray = lstrFields.ToArray
                     Next
-                    File.Delete(path)
 
                     Dim results As DataRow() = dt_Temp.[Select]()
                     Dim strFolderPath As String
@@ -250,6 +254,12 @@ Partial Public Class BuiltinReports
                    "3.List of permissions for files." & vbNewLine &
                    "4.List of permissions for specific users and groups on files.", MsgBoxStyle.Critical, mVariables.GStr_MsgCap)
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "ConvertCSVToDataTable")
+            mblnExportFileValid = False
+            If lintRowsBefore >= 0 Then
+                While dtCSVSource.Rows.Count > lintRowsBefore
+                    dtCSVSource.Rows.RemoveAt(dtCSVSource.Rows.Count - 1)
+                End While
+            End If
         End Try
     End Function
 #End Region
