@@ -194,6 +194,7 @@ Partial Public Class BuiltinReports
             Dim drow As DataRow
             Dim j As Integer = 0
             Dim ColumnsRecordCount As Integer
+            Dim HeaderStartColumn As Integer = 0
             Dim FinalStringTextArr() As String
             Dim NoOfTitle As Integer = 0
             Dim allLine As List(Of Object) = New List(Of Object)()
@@ -211,7 +212,7 @@ Partial Public Class BuiltinReports
             End If
 
             ' Opened read-only. Every sheet in the workbook is scanned in order.
-            Dim document As SpreadsheetDocument = SpreadsheetDocument.Open(ReportPath, False)
+            Using document As SpreadsheetDocument = SpreadsheetDocument.Open(ReportPath, False)
             Dim workbookpart As WorkbookPart = document.WorkbookPart
             For Each sheetpart As Sheet In workbookpart.Workbook.Descendants(Of Sheet)()
                 Dim worksheetPart As WorksheetPart = DirectCast(workbookpart.GetPartById(sheetpart.Id), WorksheetPart)
@@ -231,9 +232,10 @@ Partial Public Class BuiltinReports
                         ElseIf text.Contains("Generated on:") Then
                             widgets.Items.Add(text)
                         ElseIf text.Contains("Folder Path") Or text.Contains("User Name") Or text.Contains("Folder/File Path") Then
+                            If r1.Elements(Of Cell)().First().CellReference IsNot Nothing Then HeaderStartColumn = GetColumnIndex(r1.Elements(Of Cell)().First().CellReference.Value)
                             For Each cc As Cell In r1.Elements(Of Cell)()
                                 Dim ColumnCellText As String = GetCellValue(document, cc)
-                                dtable.Columns.Add(ColumnCellText, GetType(String))
+                                dtable.Columns.Add(ColumnCellText, GetType(String)).DefaultValue = String.Empty
                             Next
                             ' The rest of the header row has already been consumed, so scanning of
                             ' this row stops.
@@ -246,9 +248,10 @@ Partial Public Class BuiltinReports
                                 ColumnsRecordCount = 0
                                 For Each cc As Cell In r1.Elements(Of Cell)()
                                     Dim ColumnCellText As String = GetCellValue(document, cc)
-                                    ' Values are placed by their order inside the row, not by
-                                    ' their column reference. A row with more cells than header
-                                    ' columns throws.
+                                    ' Values are placed by their column reference when present,
+                                    ' else by their order inside the row. A cell beyond the
+                                    ' header columns throws.
+                                    If cc.CellReference IsNot Nothing Then ColumnsRecordCount = GetColumnIndex(cc.CellReference.Value) - HeaderStartColumn
                                     drow(ColumnsRecordCount) = ColumnCellText
                                     ColumnsRecordCount += 1 ' increase record count
                                 Next
@@ -261,6 +264,7 @@ Partial Public Class BuiltinReports
                     Next
                 Next
             Next
+            End Using
             Dim NecessaryString As String = widgets.Items(0).Text
             ' Only the text before the first comma is checked for the tool name, e.g. "NTFS
             ' Security Auditor, ..." gives "NTFS Security Auditor".
@@ -361,6 +365,16 @@ Partial Public Class BuiltinReports
                 Return value
             End If
         End If
+    End Function
+
+    ' Zero-based column index from a cell reference, e.g. "C5" gives 2.
+    Private Shared Function GetColumnIndex(cellReference As String) As Integer
+        Dim index As Integer = 0
+        For Each ch As Char In cellReference
+            If Not Char.IsLetter(ch) Then Exit For
+            index = index * 26 + (AscW(Char.ToUpperInvariant(ch)) - AscW("A"c) + 1)
+        Next
+        Return index - 1
     End Function
 
 End Class
