@@ -181,6 +181,7 @@ Partial Public Class BuiltinReports
             ' The loops below then skip it by name.
             GetSubListedBaseFolderForCompareACLsExport(strServerName, strFolderName, strShareDomainname)  'Get Folder
 
+            Subfolderlevel = VarSubFolderlevelList
             If IncludeSubFolder Then
                 ' Only the first True flag in this order is used: up to, only on, after, then
                 ' leaf. If none is set, only the share folder is collected.
@@ -271,10 +272,9 @@ Partial Public Class BuiltinReports
     ''' To get all leaf folders (folders without sub folders) below the given base folder
     ''' </summary>
     Private Sub ProcessFolderLeafNLevels(ByVal basefolderpath As String, ByRef ListSubLeafname As List(Of String))
-        ' This call is outside the Try, so an error listing basefolderpath reaches the caller.
-        ' There it ends sub-folder collection for the whole share.
-        Dim BaseFolderList() As String = Directory.GetDirectories(basefolderpath)
+        ' An error listing basefolderpath is logged here, so sibling folders are still scanned.
         Try
+            Dim BaseFolderList() As String = Directory.GetDirectories(basefolderpath)
             ' A folder with no sub folders is a leaf. A share with none yields just the share
             ' itself, which the caller then skips.
             If BaseFolderList.Count = 0 Then
