@@ -99,11 +99,10 @@ Partial Public Class BuiltinReports
 								' pairings add no duplicate.
 								If Not String.Equals(Change, "Matched", StringComparison.InvariantCultureIgnoreCase) Then
 									Dim ExportRowMatch As DataRow = Nothing
-									' Picks the first row in table order with the same change
-									' label and user name. This is not necessarily the row the
-									' filter returned.
+									' Picks the row the filter returned, which carries the
+									' earlier label.
 									For Each ExportRowM As DataRow In dtExportMain.Rows
-										If ExportRowM.Item(7).ToString = Change AndAlso String.Equals(DRowExport(0).ItemArray(2).ToString, ExportRowM.Item(2).ToString, StringComparison.InvariantCultureIgnoreCase) Then
+										If ExportRowM Is DRowExport(0) Then
 											ExportRowMatch = ExportRowM
 											Exit For
 										End If
@@ -131,7 +130,7 @@ Partial Public Class BuiltinReports
 								If Not String.Equals(Change, "Matched", StringComparison.InvariantCultureIgnoreCase) Then
 									Dim ActualRowMatch As DataRow = Nothing
 									For Each ActualRowM As DataRow In dtActualMain.Rows
-										If ActualRowM.Item(7).ToString = Change AndAlso String.Equals(DRowActual(0).ItemArray(2).ToString, ActualRowM.Item(2).ToString, StringComparison.InvariantCultureIgnoreCase) Then
+										If ActualRowM Is DRowActual(0) Then
 											ActualRowMatch = ActualRowM
 											Exit For
 										End If
@@ -457,9 +456,9 @@ Partial Public Class BuiltinReports
 			' An empty filter selects every row, and sorting by user name groups each user's
 			' entries in the report.
 			Dim drc() As DataRow = dtExportMain.Select("", "UserName ASC")
-			' CopyToDataTable throws when given no rows. If dtActual held no rows, the
-			' exception is caught below and nothing is written to dtCompareResult.
-			Dim actualMatchedFolder As DataTable = drc.CopyToDataTable()
+			' CopyToDataTable throws when given no rows, so an empty selection takes an
+			' empty copy of the table's layout instead.
+			Dim actualMatchedFolder As DataTable = If(drc.Length > 0, drc.CopyToDataTable(), dtExportMain.Clone())
 
 			For RowA As Integer = 0 To drc.Length - 1
 				' The "(B)" suffix on the folder path marks rows drawn from dtActual. Index 7
