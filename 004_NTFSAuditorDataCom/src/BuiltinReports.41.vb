@@ -323,7 +323,7 @@ Partial Public Class BuiltinReports
             End If
             If Not IsAlreadyFoldersUpdated(str_FolderPath) Then
                 If StoreBasicCompareFolderProperties(Me.MainTable, str_ServerName, str_ShareName, FD, str_FolderPath, str_Permission, False) Then
-                    ProcessAceListForCompareACLsShareFolders(str_ShareName, FD, mainStr, str_ServerName, str_Permission, rootPath)
+                    ProcessAceListForCompareACLsShareFolders(str_ShareName, FD, str_FolderPath, str_ServerName, str_Permission, rootPath)
                 End If
             End If
         Catch ex As Exception
@@ -414,8 +414,8 @@ Partial Public Class BuiltinReports
             End If
             str_ServerName = GetServerNameFromUNCPath(rootPath)
             AssignedServerName = str_ServerName
-            ' Rules are read again from the path passed as rootPath (the caller's mainStr), not
-            ' from the folder the caller read.
+            ' Rules are read again from the path passed as rootPath, which is the folder the
+            ' caller read.
             directorySecurity = System.IO.Directory.GetAccessControl(rootPath)
 
             ' With ExcludeInheritance set, only explicit rules are listed; otherwise inherited
