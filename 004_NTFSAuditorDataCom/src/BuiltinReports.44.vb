@@ -113,6 +113,7 @@ Partial Public Class BuiltinReports
                 End If
             End Using
         Catch ex As Exception
+            WriteToLog(Err.Number, Err.Description, "Built-in Reports", "EnumerateDomainGroupMembersForMemberServers1")
         End Try
     End Function
     Private Function EnumerateDomainGroupMembersForMemberServers(ByVal TopUser As DirectoryEntry, ByVal AllUser As DirectoryEntry, ByVal dirGroup As DirectoryEntry, ByVal GroupSid As SecurityIdentifier, ByVal level As Integer, ByVal strServer As String, Optional ByVal IncludeNestedGroups As Boolean = False)
@@ -230,6 +231,8 @@ Partial Public Class BuiltinReports
             End Using
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "EnumerateDomainGroupMembersForMemberServers")
+        Finally
+            If cResults IsNot Nothing Then cResults.Dispose()
         End Try
     End Function
     Private Function DoesGroupExist(ByVal path As String, ByVal strUserName As String, ByVal strPassword As String, ByRef accname As String) As Boolean
@@ -390,8 +393,10 @@ Partial Public Class BuiltinReports
             CloseSQLConnection(MySQLCn, True)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFolderPropertiesInSQL")
+            CloseSQLConnection(MySQLCn, True)
             Return False
         Finally
+            If CmdSQL IsNot Nothing Then CmdSQL.Dispose()
             MySQLCn = Nothing
             CmdSQL = Nothing
             FO_FilePath_converted = Nothing
@@ -416,6 +421,7 @@ Partial Public Class BuiltinReports
                 End If
                 strSQL = "INSERT INTO " & strDatabase & " VALUES('" & Replace(FS_FileOrFolderPath, "'", "''") & "','" & Replace(FS_FileOrFolderName, "'", "''") & "','" & Replace(FSUserorGroupName, "'", "''") & "','" & Replace(FS_FileOrFolderPath_converted, "'", "''") & "','" & Replace(FSFolderNameType, "'", "''") & "','" & Replace(FSOwnerType, "'", "''") & "','" & Replace(FSPermissionType, "'", "''") & "','" & Replace(FSPropagationType, "'", "''") & "','" & Replace(FSInheritedFrom, "'", "''") & "','" & Replace(FSEffectivePermission, "'", "''") & "','" & Replace(FSPermissions, "'", "''") & "','" & Replace(AccountLogonName, "'", "''") & "','" & Replace(AccLogonName, "'", "''") & "','" & Replace(FS_FileOrFolderParentPath, "'", "''") & "','" & Replace(AccessibilityState, "'", "''") & "','" & Replace(FS_SharePath, "'", "''") & "')"
                 ExecuteSQL(CurrentPath(DatabaseName), strSQL, "StoreBasicFolderSecurity")
+                blnResult = True
             Else
                 blnResult = StoreBasicFolderSecurityInSQL(strDatabase, FS_FileOrFolderPath, FS_FileOrFolderName, FSUserorGroupName, FS_SharePath, FSFolderNameType, FSOwnerType, FSPermissionType, FSPropagationType, FSPermissions, FSInheritedFrom, FSEffectivePermission, AccountLogonName, AccLogonName, FS_FileOrFolderParentPath, AccessibilityState, showFullPath)
             End If
