@@ -114,13 +114,13 @@ Partial Public Class BuiltinReports
                 End If
                 StoreBasicFilePropertiesSQL = True
             End If
-            ' This runs whether or not the connection was opened. If OpenSQLConnection fails, the
-            ' function returns False without logging.
-            CloseSQLConnection(sConnection, True)
         Catch ex As Exception
             StoreBasicFilePropertiesSQL = False
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFilePropertiesSQL")
         Finally
+            ' This runs whether or not the connection was opened. If OpenSQLConnection fails, the
+            ' function returns False without logging.
+            CloseSQLConnection(sConnection, True)
             sConnection = Nothing
             sCommand = Nothing
             strFilePath = Nothing
@@ -229,10 +229,10 @@ Partial Public Class BuiltinReports
                 End If
                 StoreBasicFileSecuirtySQL = True
             End If
-            CloseSQLConnection(sConnection, True)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFileSecuirtySQL")
         Finally
+            CloseSQLConnection(sConnection, True)
             sConnection = Nothing
             sCommand = Nothing
             strDirectoryPath = Nothing
@@ -517,16 +517,16 @@ Partial Public Class BuiltinReports
                 disableflag = False
                 If DisabledAccounts = True Then
                     If strAccountTypeSIDValue = "User (Disabled)" Then
-                        disableflag = False
+                        disableflag = True
                     ElseIf strAccountTypeSIDValue = "User (Expired, Disabled)" Then
-                        disableflag = False
+                        disableflag = True
                     End If
                 End If
                 If ExpiredAccounts = True Then
                     If strAccountTypeSIDValue = "User (Expired)" Then
-                        disableflag = False
+                        disableflag = True
                     ElseIf strAccountTypeSIDValue = "User (Expired, Disabled)" Then
-                        disableflag = False
+                        disableflag = True
                     End If
                 End If
 
