@@ -277,10 +277,13 @@ Partial Public Class BuiltinReports
 
                     SearchForAuditAdvancedPermissions(SearchlistEqualFailure, SearchlistEqualFailureni, ExistingAdvancedPermsDict, strUserName, strFolderpath, SearchObjectSID, BuiltinReports.FAILURE, strFoldername, strShareFolderName, strServerName, ItemObjectType, SearchlistdiffFailure, SearchlistdiffFailureni)
                 End If
-                ' The All pass adds into the same lists as the Failure pass. When both
-                ' IsFailure and IsAll are set, the All rows therefore carry the failure
-                ' permissions as well; the Contains checks only prevent repeats.
+                ' The All pass starts from fresh lists, so the All rows carry only the
+                ' all-access permissions; the Contains checks only prevent repeats.
                 If IsAll Then
+                    SearchlistEqualFailure = New List(Of String)()
+                    SearchlistdiffFailure = New List(Of String)()
+                    SearchlistEqualFailureni = New List(Of String)()
+                    SearchlistdiffFailureni = New List(Of String)()
                     If ExistingBasicPermDict.ContainsKey(SearchObjectSID + BuiltinReports.ALL) Then
 
                         ExistingBasicPermDict.TryGetValue(SearchObjectSID + BuiltinReports.ALL, ace)
