@@ -234,10 +234,13 @@ Partial Public Class BuiltinReports
                     SearchAllItemsForAuditAdvancedPermissions(denyLevelPermsMergedList, denyNILevelPermsMergeList, ExistingAdvancedPermsDict, strUserName, strFolderpath,
                                                                   SearchObjectSID, FAILURE, strShareName, strShareFolderName, strServerName, objectType, ExtraDenyperms, DenyExtraPerms)
                 End If
-                ' The all pass shares the failure lists, and they are not cleared between the two
-                ' passes. When both kinds are selected, the all rows also carry the failure
-                ' rights.
+                ' The all pass shares the failure lists, so they are cleared before the all pass
+                ' fills them.
                 If IsAll Then
+                    denyLevelPermsMergedList.Clear()
+                    denyNILevelPermsMergeList.Clear()
+                    ExtraDenyperms.Clear()
+                    DenyExtraPerms.Clear()
                     ' Combined rights are stored under "$ALL" (inherited) and "$ALLNI" (explicit).
                     If ExistingBasicPermDict.ContainsKey(SearchObjectSID & ALL) Then
                         ExistingBasicPermDict.TryGetValue(SearchObjectSID & ALL, existingBasicPermission)
@@ -431,7 +434,7 @@ Partial Public Class BuiltinReports
                             If PrintedInheritedDeny = False Then
                                 StoreSearchCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, CurrentAdvancedPerms, _
                                                        DifferenceOfPerms, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions,
-                                                       strCurrentSID, DENY_ONLY, YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                                                       strCurrentSID, FAILURE_ONLY, YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
 
                             End If
                         End If
