@@ -95,8 +95,8 @@ Partial Public Class BuiltinReports
                 ' Same one-row-per-inheritance rule as the success branch, with rows labelled
                 ' FAILURE_ONLY.
                 Case BuiltinReports.FAILURE
-                    If HoldingAdvancePerms.ContainsKey(strCurrentSID & BuiltinReports.DENY) = True Then
-                        HoldingAdvancePerms.TryGetValue(strCurrentSID & BuiltinReports.DENY, PresentHoldingAdvancedPermission)
+                    If HoldingAdvancePerms.ContainsKey(strCurrentSID & BuiltinReports.FAILURE) = True Then
+                        HoldingAdvancePerms.TryGetValue(strCurrentSID & BuiltinReports.FAILURE, PresentHoldingAdvancedPermission)
                         If String.IsNullOrEmpty(PresentHoldingAdvancedPermission) = False Then
                             SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, PresentHoldingAdvancedPermission, thisFilepresentSuccess, thisFilepresentSuccessNotInherited)
                             If SetOneTimeConstant = True Or SetOneTimeALL = True Then
