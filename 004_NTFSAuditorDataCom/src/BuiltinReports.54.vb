@@ -480,7 +480,7 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             ' Errors are logged per item and not rethrown, so the pipeline goes on with the next
             ' item.
-            If Err.Number = 5 Then
+            If TypeOf ex Is UnauthorizedAccessException Then
                 WriteToLog(Err.Number, "Access is denied", "Built-in Reports", "GetFileListedPermission")
             Else
                 WriteToLog(Err.Number, Err.Description, "Built-in Reports", " GetFileListedPermission")
