@@ -166,6 +166,7 @@ Partial Public Class BuiltinReports
                 ' Only SIDs listed in ListOfUnProcessedFolders are written; other entries of
                 ' ObjectEffectiveDict are passed over.
                 If (ListOfUnProcessedFolders.ContainsKey(strSID)) Then
+                    Try
                     ' TryGetValue yields Nothing for a missing key, so all four strings are reset
                     ' for each SID, including the NI ones declared outside the loop.
                     ExistingBasicDict.TryGetValue(strSID & BuiltinReports.ALLOW, sSIDAllow)
@@ -191,8 +192,8 @@ Partial Public Class BuiltinReports
                     strPermissioninfo = RemoveDuplicatePermissions(strPermissioninfo)
 
                     ' A string that is not a valid SID makes this constructor throw. The catch
-                    ' then ends the whole loop, so later SIDs and the batched database insert
-                    ' below are skipped.
+                    ' below logs it and skips this SID; later SIDs and the batched database
+                    ' insert still run.
                     Dim Trustee As New System.Security.Principal.SecurityIdentifier(strSID)
                     Dim DoaminName As String = String.Empty
                     Dim IsGroupOrUser As String = String.Empty
@@ -311,7 +312,7 @@ Partial Public Class BuiltinReports
                                 For Each suBmember In objEffective
                                     ' Members, Type and SubGroup are late-bound on Object items
                                     ' and resolved at run time. An item without them throws and
-                                    ' ends processing the same way.
+                                    ' ends processing of this SID the same way.
                                     dataTableMembers = suBmember.Members
                                     DtypeForGrpobtained = suBmember.Type
                                     ObjSubgrp = suBmember.SubGroup
@@ -393,6 +394,9 @@ Partial Public Class BuiltinReports
                             End If
                         End If
                     End If
+                    Catch exSid As Exception
+                        Call WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreSpecificEffectivePermissionForGroup_File")
+                    End Try
                 End If
             Next
             ' All queued rows go out in one call, joined with ';'. Nothing is sent when no SID
