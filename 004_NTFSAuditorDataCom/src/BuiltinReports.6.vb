@@ -57,6 +57,8 @@ Partial Public Class BuiltinReports
             ' Inside Catch, Err is filled from the caught exception, so its number and message
             ' reach the log.
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreCentralAccesRulesDetails")
+            If objRS IsNot Nothing Then mGlob.CloseRecordset(objRS, True)
+            If objConn IsNot Nothing Then mGlob.CloseConnection(objConn)
         Finally
             objConn = Nothing
             objRS = Nothing
@@ -107,6 +109,7 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             blnSuccess = False
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreCentralAccessRuleDetailsSQL")
+            If objConn IsNot Nothing Then objConn.Close()
         Finally
             objConn = Nothing
             objComm = Nothing
@@ -166,6 +169,8 @@ Partial Public Class BuiltinReports
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreCentralaccesspolicyDetails")
+            If objRS IsNot Nothing Then mGlob.CloseRecordset(objRS, True)
+            If objConn IsNot Nothing Then mGlob.CloseConnection(objConn)
         Finally
             objConn = Nothing
             objRS = Nothing
@@ -217,6 +222,7 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             blnSuccess = False
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreCentralaccesspolicyDetailsSQL")
+            If objConn IsNot Nothing Then objConn.Close()
         Finally
             objConn = Nothing
             objComm = Nothing
@@ -289,6 +295,8 @@ Partial Public Class BuiltinReports
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreAppliedFolderPolicy")
+            If objRS IsNot Nothing Then mGlob.CloseRecordset(objRS, True)
+            If objConn IsNot Nothing Then mGlob.CloseConnection(objConn)
         Finally
             objConn = Nothing
             objRS = Nothing
@@ -347,6 +355,7 @@ Partial Public Class BuiltinReports
             CloseSQLConnection(objConn, True)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreAppliedFolderPolicySQL")
+            If objConn IsNot Nothing Then objConn.Close()
         Finally
             objConn = Nothing
             objComm = Nothing
@@ -420,6 +429,8 @@ Partial Public Class BuiltinReports
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreEffectiveDACSecurity")
+            If objRS IsNot Nothing Then mGlob.CloseRecordset(objRS, True)
+            If objConn IsNot Nothing Then mGlob.CloseConnection(objConn)
         Finally
             objConn = Nothing
             objRS = Nothing
@@ -478,6 +489,7 @@ Partial Public Class BuiltinReports
             CloseSQLConnection(objConn, True)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreEffectiveDACSecuritySQL")
+            If objConn IsNot Nothing Then objConn.Close()
         Finally
             objConn = Nothing
             objComm = Nothing
