@@ -83,6 +83,8 @@ Partial Public Class BuiltinReports
 
 
         Catch ex As Exception
+            If mdtBasicFolderSec IsNot Nothing Then mGlob.CloseRecordset(mdtBasicFolderSec, True)
+            If mcnBasicFolderSec IsNot Nothing Then mGlob.CloseConnection(mcnBasicFolderSec)
             Me.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFolderSecurity")
         Finally
             mcnBasicFolderSec = Nothing
@@ -136,6 +138,8 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             Me.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFolderSecurityDetailsSQL")
         Finally
+            If mcmdtBasicFolderSec IsNot Nothing Then mcmdtBasicFolderSec.Dispose()
+            If mcnBasicFolderSec IsNot Nothing Then mcnBasicFolderSec.Dispose()
             mcnBasicFolderSec = Nothing
             mcmdtBasicFolderSec = Nothing
             ValidFolderPath = Nothing
@@ -187,14 +191,16 @@ Partial Public Class BuiltinReports
         Dim strGivenNameAttribute As String = "givenName"
         Dim key As String = Nothing
         Dim blnEmailinfor As Boolean
+        Dim dsSrchResult As DirectorySearcher = Nothing
+        Dim objEntry As DirectoryEntry = Nothing
+        Dim objGroupEntry As DirectoryEntry = Nothing
+        Dim objManagerEntry As DirectoryEntry = Nothing
         Try
             key = strGroupName.Substring(strGroupName.LastIndexOf("\") + 1)
-            Dim dsSrchResult As DirectorySearcher
             Dim strgivenname As String
             Dim index As Integer = strGroupName.IndexOf("\")
             Dim arrDns As New List(Of String)
             Dim strManagerUserDn As String
-            Dim objEntry As DirectoryEntry
             Dim dsSub As SearchResult
             Dim objInfoStruct As Object = Nothing
             arrDns = EnumerateDCsFromDomain(strDomain, strUser, strPass, objInfoStruct)
@@ -228,8 +234,7 @@ Partial Public Class BuiltinReports
 
                     If Not blnEmailinfor Then
 
-                        Dim objGroupEntry As New DirectoryEntry(dsSub.Path, strUser, strPass)
-                        Dim objManagerEntry As DirectoryEntry
+                        objGroupEntry = New DirectoryEntry(dsSub.Path, strUser, strPass)
                         Dim objGroupCollection As System.DirectoryServices.PropertyCollection = objGroupEntry.Properties
                         strManagerUserDn = System.Convert.ToString(objGroupCollection.Item(strColumn).Value)
 
@@ -252,6 +257,11 @@ Partial Public Class BuiltinReports
 
         Catch ex As Exception
             Me.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetEmailForADGroup")
+        Finally
+            If dsSrchResult IsNot Nothing Then dsSrchResult.Dispose()
+            If objManagerEntry IsNot Nothing Then objManagerEntry.Dispose()
+            If objGroupEntry IsNot Nothing Then objGroupEntry.Dispose()
+            If objEntry IsNot Nothing Then objEntry.Dispose()
         End Try
 
     End Sub
@@ -277,6 +287,7 @@ Partial Public Class BuiltinReports
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                 strSQL21 = "Insert into [" & ADConnectionManager.GetSQLTablesName() & mstrReportTableName & TimeStampName & "tblFolders-SOXPermissions] ([Folder Path],[Folder Name],[Group Name],[ManagedBy(Dn)],[E-mail],[FolderManager]) Values(@FolderPath,@FolderName,@GroupName,@ManagedBy,@Email,@FolderManager)"
                 Dim cnSOX As New SqlClient.SqlConnection
+                Try
                 If OpenSQLConnection(cnSOX, ADConnectionManager.GetSQLDBName()) Then
                     Using cmdSOX As New SqlCommand(strSQL21, cnSOX)
                         AddTextParameter(cmdSOX, "@FolderPath", Filepath)
@@ -289,6 +300,9 @@ Partial Public Class BuiltinReports
                     End Using
                     CloseSQLConnection(cnSOX, True)
                 End If
+                Finally
+                    If cnSOX IsNot Nothing Then cnSOX.Dispose()
+                End Try
             End If
         Catch ex As Exception
             Me.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "SaveSOXPermissionsDetail")
