@@ -113,6 +113,8 @@ Partial Public Class BuiltinReports
                 ElseIf Group = "Well Known Sid" Then
                     strGroupName = "Well Known Sid"
                     enumObjectType = NTFSSecurityManagementSuiteCommon.mGlob.ObjectType.WellKnownSID
+                Else
+                    strGroupName = Group
                 End If
 
                 ' Only user accounts get a status suffix. The domain controller is looked up again
@@ -384,6 +386,7 @@ Partial Public Class BuiltinReports
                     ' layout for AddNew.
                     strQuery = "SELECT * FROM " & strRecordSetName & " Where 1=2"
                     If OpenRecordSet(objRecordset, strQuery, objConnection, NTFSSecurityManagementSuiteCommon.mGlob.CursorTypeEnum.adOpenForwardOnly, NTFSSecurityManagementSuiteCommon.mGlob.LockTypeEnum.adLockOptimistic, NTFSSecurityManagementSuiteCommon.mGlob.CursorLocationEnum.adUseClient) = True Then
+                        Err.Number = 0
                         objRecordset.AddNew()
                         objRecordset("Host Name") = strServerName
                         objRecordset("Share Name") = strShareDirectory
@@ -399,13 +402,12 @@ Partial Public Class BuiltinReports
                             objRecordset.CancelUpdate()
                             StoreBasicFolderPropertiesForSecurityVulnerabilities = False
                             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFolderPropertiesForSecurityVulnerabilities-RecordSetStore")
+                        Else
+                            objRecordset.Update()
+                            StoreBasicFolderPropertiesForSecurityVulnerabilities = True
                         End If
-                        objRecordset.Update()
-                        StoreBasicFolderPropertiesForSecurityVulnerabilities = True
                     End If
-                    CloseRecordset(objRecordset, True)
                 End If
-                CloseConnection(objConnection)
             Else
                 ' The SQL Server backend receives the same arguments and returns its own result.
                 StoreBasicFolderPropertiesForSecurityVulnerabilities = StoreBasicFolderPropertiesForSecurityVulnerabilitiesInSQL(strRecordSetName, strServerName, strShareDirectory, strSubFolders, strPath, strFileServer, strComments, strSearchString, blnIsProtected)
@@ -415,6 +417,12 @@ Partial Public Class BuiltinReports
             StoreBasicFolderPropertiesForSecurityVulnerabilities = False
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFolderPropertiesForSecurityVulnerabilities")
         Finally
+            If objRecordset IsNot Nothing Then
+                CloseRecordset(objRecordset, True)
+            End If
+            If objConnection IsNot Nothing Then
+                CloseConnection(objConnection)
+            End If
             objConnection = Nothing
             objRecordset = Nothing
             strFullPath = Nothing
@@ -464,12 +472,12 @@ Partial Public Class BuiltinReports
                 End If
                 StoreBasicFolderPropertiesForSecurityVulnerabilitiesInSQL = True
             End If
-            CloseSQLConnection(objSQLConnection, True)
 
         Catch ex As Exception
             StoreBasicFolderPropertiesForSecurityVulnerabilitiesInSQL = False
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFolderPropertiesForSecurityVulnerabilitiesInSQL")
         Finally
+            CloseSQLConnection(objSQLConnection, True)
             objSQLConnection = Nothing
             objSQLCommand = Nothing
             strFullPath = Nothing
