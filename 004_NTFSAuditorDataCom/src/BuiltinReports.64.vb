@@ -75,6 +75,8 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             ' An exception before the write leaves the result False.
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFolderSecurityForSecurityVulnerabilities")
+            If objRecordset IsNot Nothing Then NTFSSecurityManagementSuiteCommon.mGlob.CloseRecordset(objRecordset, True)
+            If objConnection IsNot Nothing Then NTFSSecurityManagementSuiteCommon.mGlob.CloseConnection(objConnection)
         Finally
             objConnection = Nothing
             objRecordset = Nothing
@@ -130,6 +132,7 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFolderSecurityForSecurityVulnerabilitiesSQL")
         Finally
+            If objConnection IsNot Nothing Then objConnection.Dispose()
             objConnection = Nothing
             objCommand = Nothing
             strFolderPath = Nothing
@@ -193,6 +196,13 @@ Partial Public Class BuiltinReports
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetAccountsForSecurityVulnerabilities")
+            If ADConnectionManager.BackEndDatabase = 0 Then
+                If objRecordset IsNot Nothing Then NTFSSecurityManagementSuiteCommon.mGlob.CloseRecordset(objRecordset, True)
+                If objConnection IsNot Nothing Then NTFSSecurityManagementSuiteCommon.mGlob.CloseConnection(objConnection)
+            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                If objRecordset IsNot Nothing Then NTFSSecurityManagementSuiteCommon.mGlob.CloseRecordsetEx(objRecordset)
+                If objConnection IsNot Nothing Then NTFSSecurityManagementSuiteCommon.mGlob.CloseDBConnectionEx(objConnection)
+            End If
         End Try
         Return dictAccounts
     End Function
