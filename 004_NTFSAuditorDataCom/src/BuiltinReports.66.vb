@@ -179,7 +179,7 @@ Partial Public Class BuiltinReports
             objDirectorySecurity = Directory.GetAccessControl(strPathName)
             GetRemainingPath(strPathName, strReportFolderPath)
 
-            colFolderPermissionList = objDirectorySecurity.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
+            colFolderPermissionList = objDirectorySecurity.GetAccessRules(True, Not Me.ExcludeInheritance, GetType(System.Security.Principal.SecurityIdentifier))
             strVulnerabilitiesFolder = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strVulnerabilitiesFolder = System.IO.Path.GetFileName(strVulnerabilitiesFolder)
             For Each objFileSystemAccessRule As FileSystemAccessRule In colFolderPermissionList
@@ -637,8 +637,8 @@ Skip_dir:
 
             Exit Sub
         Catch ex As Exception
-            ' Error number 5 is logged with a fixed message instead of the description.
-            If Err.Number = 5 Then
+            ' An access-denied failure is logged with a fixed message instead of the description.
+            If TypeOf ex Is UnauthorizedAccessException Then
                 WriteToLog(Err.Number, "Acess is denied", "Built-in Reports", "GetVulnerabilitiesSubFolderForDisableAccount")
             Else
                 WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetVulnerabilitiesSubFolderForDisableAccount")
@@ -691,7 +691,7 @@ Skip_dir:
                 strVulnerabilitiesServerPath = System.IO.Path.GetFileName(strVulnerabilitiesServerPath)
             End If
 
-            If Me.IncludeErrorDetails = True Then
+            If Me.IncludeErrorDetails = True AndAlso Not File.Exists(strFolderPath) Then
                 ' With IncludeErrorDetails on, a folder whose contents cannot be listed throws
                 ' here and gets an error row before its rules are read.
                 Dim subdirectoryEntries As String() = Directory.GetDirectories(strFolderPath)
