@@ -101,6 +101,7 @@ Partial Public Class BuiltinReports
                 End If
 
 
+                strUserType = String.Empty
                 ' "Alias" and "Group" are both reported as Group.
                 If strObjectType = "Alias" Or strObjectType = "Group" Then
                     strUserType = "Group"
