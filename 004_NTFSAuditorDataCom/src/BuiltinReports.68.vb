@@ -131,6 +131,8 @@ Partial Public Class BuiltinReports
                     ElseIf strResolvedSIDValue = "Well Known Sid" Then
                         strGrouporUser = "Well Known Sid"
                         mObjectType = mGlob.ObjectType.WellKnownSid
+                    Else
+                        strGrouporUser = strResolvedSIDValue
                     End If
 
                     ' Only user accounts get a domain controller lookup and an account status
