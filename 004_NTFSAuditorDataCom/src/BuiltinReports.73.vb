@@ -53,7 +53,8 @@ Partial Public Class BuiltinReports
             strMainTable2 = strTableName2
             DatabaseName = "NTFSSASV.ark"
             ' Every per-share array is read at the same index, so each must be at least as long as
-            ' varShareFoldersList.
+            ' varShareFoldersList. 015 leaves the last slot of each array empty, so the loop stops
+            ' one short of the upper bound.
             For intX As Integer = 0 To varShareFoldersList.GetUpperBound(0) - 1
                 If Not blnStopEffective Then
                     strServerName = GetServerNameFromUNCPath(CStr(varShareFoldersList(intX)))
@@ -426,9 +427,8 @@ Partial Public Class BuiltinReports
             strEffectiveFolderName = strFolderPath
             folderAcl = Directory.GetAccessControl(strFolderPath)
             GetInheritedNames(strFolderPath, strfolderinherit)
-            ' Inherited rules are always read here, whatever ExcludeInheritance is set to in the
-            ' caller.
-            aiceAccessRules = folderAcl.GetAccessRules(True, True, GetType(SecurityIdentifier))
+            ' Inherited rules are read here only when ExcludeInheritance is off, as in the caller.
+            aiceAccessRules = folderAcl.GetAccessRules(True, Not ExcludeInheritance, GetType(SecurityIdentifier))
             strShareFolderName2008 = GetShareFolderNameFromUNCPath(strShareUNCPath)
 
             strShareFolderName2008 = Path.GetFileName(strShareFolderName2008)
