@@ -352,6 +352,8 @@ Partial Public Class BuiltinReports
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFolderSecuirtyForEffectiveInVulnerabilities")
+            If recordset IsNot Nothing Then NTFSSecurityManagementSuiteCommon.mGlob.CloseRecordset(recordset, True)
+            If connection IsNot Nothing Then NTFSSecurityManagementSuiteCommon.mGlob.CloseConnection(connection)
 
         Finally
             connection = Nothing
