@@ -213,6 +213,7 @@ Partial Public Class BuiltinReports
                                 .Dispose()
                             End With
                         End Using
+                        returnFlg = True
                     Catch ex As Exception
                         WriteToLog(Err.Number, ex.Message, "Built-in Reports", "StoreBasicFolderSercurity-ExecuteQuery")
                     End Try
