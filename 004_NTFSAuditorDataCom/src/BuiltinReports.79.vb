@@ -213,8 +213,10 @@ Partial Public Class BuiltinReports
                 objDirSearcher.SizeLimit = 0
                 objDirSearcher.AttributeScopeQuery = "member"
 
-                For Each srSearchResults In objDirSearcher.FindAll
+                Using colSearchResults As SearchResultCollection = objDirSearcher.FindAll
+                For Each srSearchResults In colSearchResults
                     strSearchResults = ""
+                    Dim strPrevPaths As String = Paths
                     Call GetGroupTypeFromPath(srSearchResults.Path, blnHasRights, strUserName, strUserPassword, lngGroupTypeFromPath)
                     If (lngGroupTypeFromPath <> 2) Then
                         blnResult = IsMemberOfResultGroup(srSearchResults.Path, strUserpath, objDCDetails, strSearchResults)
@@ -228,13 +230,17 @@ Partial Public Class BuiltinReports
                             If blnResult = True Then
                                 Exit For
                             End If
-                            Paths = Paths.Replace("->" & strSearchResults, "")
+                            Paths = strPrevPaths
                         End If
                     End If
                 Next
+                End Using
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "FilterOnlyGroupsFromGivenGroup")
+        Finally
+            If objDirSearcher IsNot Nothing Then objDirSearcher.Dispose()
+            If objDirEntry IsNot Nothing Then objDirEntry.Dispose()
         End Try
 
         Return blnResult
