@@ -331,7 +331,7 @@ NextFolder:
             End If
             ' The root folder is compared without regard to case and is never audited here.
             If Not String.Equals(RootFolderPath, FolderPath, StringComparison.InvariantCultureIgnoreCase) Then
-                Await AuditFolderAsync(zRptName, FolderPath, CStr(databaseReportName), CBool(csvReportName))
+                Await AuditFolderAsync(zRptName, AssignedDomainName, FolderPath, databaseReportName)
             End If
             Dim subFolders() As String = Directory.GetDirectories(FolderPath)
             If Not (CancelTextBox Is Nothing) AndAlso Not (String.IsNullOrEmpty(CancelTextBox.Text.Trim())) Then
