@@ -352,7 +352,7 @@ ContinueNext:
             strDirectoryPath = objDirectories(iCounter)
 
             'Optimized recurive not to call if single file / or Search name was entered
-            If Me.SearchFileNameTextBox IsNot Nothing AndAlso Me.SearchFileNameTextBox.Text <> "" Then
+            If Me.SearchFileNameTextBox IsNot Nothing AndAlso Not String.IsNullOrEmpty(Me.SearchFileNameTextBox.Text.Trim()) Then
                 gbln_Searching = True
             End If
 
