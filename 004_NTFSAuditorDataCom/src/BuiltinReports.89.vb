@@ -299,6 +299,7 @@ NextFolder:
             Next
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "SearchShareFilePermissions")
+            Throw
         End Try
 
 
