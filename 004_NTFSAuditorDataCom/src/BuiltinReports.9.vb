@@ -418,13 +418,15 @@ Partial Public Class BuiltinReports
             If Not String.IsNullOrEmpty(domainName) Then
                 ' Keys are matched ignoring case, so entries stored upper-cased by the Add below
                 ' are still found.
-                For Each domainEntry As KeyValuePair(Of String, DomainDCInfo) In domainCollection
-                    If String.Equals(domainEntry.Key, domainName, StringComparison.InvariantCultureIgnoreCase) Then
-                        domainControllerinfo = domainEntry.Value
-                        domainControllerinfo.ServerName = serverName
-                        Exit For
-                    End If
-                Next
+                SyncLock domainCollection
+                    For Each domainEntry As KeyValuePair(Of String, DomainDCInfo) In domainCollection
+                        If String.Equals(domainEntry.Key, domainName, StringComparison.InvariantCultureIgnoreCase) Then
+                            domainControllerinfo = New DomainDCInfo With {.DomainName = domainEntry.Value.DomainName, .DCName = domainEntry.Value.DCName, .UserName = domainEntry.Value.UserName, .Password = domainEntry.Value.Password, .IsHasRights = domainEntry.Value.IsHasRights}
+                            domainControllerinfo.ServerName = serverName
+                            Exit For
+                        End If
+                    Next
+                End SyncLock
                 If Not IsNothing(domainControllerinfo) Then
                     domainDCName = domainControllerinfo.DCName
                     UserName = domainControllerinfo.UserName
@@ -443,6 +445,8 @@ Partial Public Class BuiltinReports
                         ElseIf Not domainCollection.ContainsKey(domainName.ToUpper()) Then
                             domainControllerinfo = New DomainDCInfo With {.DomainName = domainName, .DCName = domainDCName, .UserName = UserName, .Password = Password, .IsHasRights = IsHasRights, .ServerName = serverName}
                             domainCollection.Add(domainName.ToUpper(), domainControllerinfo)
+                        Else
+                            domainControllerinfo = New DomainDCInfo With {.DomainName = domainName, .DCName = domainDCName, .UserName = UserName, .Password = Password, .IsHasRights = IsHasRights, .ServerName = serverName}
                         End If
                     End SyncLock
                 End If
