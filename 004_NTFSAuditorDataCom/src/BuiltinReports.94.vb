@@ -224,7 +224,7 @@ Partial Public Class BuiltinReports
             ReportSubCategory = SelectedReportSubCategory
             IsAuditReport = True
             For i = 0 To FolderPaths.GetUpperBound(0) - 1
-
+                If IsCancelled Then Exit For
                 strServerName = GetServerNameFromUNCPath(FolderPaths(i))
 
                 ' This clears connection details on a host change, the same as in the folder
