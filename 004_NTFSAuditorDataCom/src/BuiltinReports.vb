@@ -1001,7 +1001,7 @@ Partial Public Class BuiltinReports
         ' The three arrays are kept by reference, not copied. Changes the caller makes to them
         ' later are visible to this object.
         Me.mvarShareFoldersList = varShareFoldersList
-        Me.mvarFolderLevelList = varSubFolderlevelList
+        Me.mvarFolderLevelList = varEnumShareFolderslevel
         Me.mvarSubFolderLevelList = varSubFolderlevelList
         Me.mstrMainTable = strTableName1
         Me.mstrFolderSecurityTable = strTableName2
