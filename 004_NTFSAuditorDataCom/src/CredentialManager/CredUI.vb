@@ -133,9 +133,12 @@ Public Class CredUI
     Public Function IsRegistryAccessAllowed(strHostName As String, Registrypath As String) As Boolean
         Dim blnAccess As Boolean = False
         Try
-            Dim currentUser = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, strHostName).OpenSubKey(Registrypath, False)
-            blnAccess = True
-            Return blnAccess
+            Using baseKey = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, strHostName)
+                Using currentUser = baseKey.OpenSubKey(Registrypath, False)
+                    blnAccess = True
+                    Return blnAccess
+                End Using
+            End Using
         Catch ex As Exception
             Dim intErrNo As Long = Err.Number
             Dim strErrMsg As String = Err.Description
