@@ -632,9 +632,8 @@ ErrHandle:
             ' varErrorInfo is written only on failure. On success it keeps whatever the caller
             ' passed in.
             If Err.Number <> 0 Then
-                ' Element 0 holds the HRESULT built from the last Win32 error recorded by the
-                ' marshaller, while element 1 holds Err.Description.
-                lngErrorCode = System.Runtime.InteropServices.Marshal.GetHRForLastWin32Error()
+                ' Element 0 holds Err.Number, while element 1 holds Err.Description.
+                lngErrorCode = Err.Number
                 strErrorMessage = Err.Description
                 ReDim varErrorInfo(1)
                 varErrorInfo(0) = lngErrorCode
@@ -678,7 +677,7 @@ ErrHandle:
         ' ----------------------------------------
         ' ERROR TRAP
         ' ----------------------------------------
-        Dim objentry As DirectoryEntry
+        Dim objentry As DirectoryEntry = Nothing
         Dim blnRetVal As Boolean = False
         Try
             ' Process credentials are used when both user name and password are empty or blnlocal
@@ -705,6 +704,8 @@ ErrHandle:
             ' The domain name is added to the logged function name so that the failing host can be
             ' found in the log.
             blnRetVal = False
+        Finally
+            If Not objentry Is Nothing Then objentry.Dispose()
         End Try
         OpenLDAPConnectionEx = blnRetVal
     End Function
@@ -745,6 +746,7 @@ ErrHandle:
 ErrHandle:
         ' REPORT ERROR
         Call WriteToLog(Err.Number, Err.Description, mstrModuleName, "Zap")
+        If Not (cnn1 Is Nothing) Then Call CloseConnection(cnn1)
         Zap = False
     End Function
 
@@ -1110,8 +1112,6 @@ ErrHandle:
         Dim strErrorMessage As String
         Dim bReturnValue As Boolean
 
-        strHostName = ""
-
         Dim lngStatusCode As Integer
 
         Dim currentconnectionstatus As mVariables.ConMGRConnectionStatusEnum
@@ -1337,7 +1337,7 @@ ErrHandle:
                     If bReturnValue = False Then
                         ' Check whether access is denied.
                         If Not IsNothing(varErrorInfo) Then
-                            If varErrorInfo(0) = &H80070000 Or (varErrorInfo(0) = -2147217405) Or (&H80070000) Then
+                            If varErrorInfo(0) = &H80070000 Or (varErrorInfo(0) = -2147217405) Or (varErrorInfo(0) = &H80070005) Then
                                 If Not objConnMGR Is Nothing Then
 
                                     ' ---------------------------------------------------
@@ -1614,7 +1614,7 @@ ErrorHandler:
                 If bReturnValue = False Then
                     ' Check whether access is denied.
                     If Not IsNothing(varErrorInfo) Then
-                        If varErrorInfo(0) = &H80070000 Or (varErrorInfo(0) = -2147217405) Or (&H80070000) Then
+                        If varErrorInfo(0) = &H80070000 Or (varErrorInfo(0) = -2147217405) Or (varErrorInfo(0) = &H80070005) Then
                             If Not objConnMGR Is Nothing Then
 
                                 ' ---------------------------------------------------
@@ -1846,7 +1846,10 @@ ErrorHandler:
             ' Opens HKLM on the remote host and then the subkey read-only. OpenSubKey returns
             ' Nothing for a missing key without raising, so True means the remote hive could be
             ' reached.
-            Dim regKeynew As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, strHostName).OpenSubKey(Registrypath, False)
+            Using regBaseKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, strHostName)
+                Dim regKeynew As Microsoft.Win32.RegistryKey = regBaseKey.OpenSubKey(Registrypath, False)
+                If Not regKeynew Is Nothing Then regKeynew.Close()
+            End Using
             blnIsRegistryAccessAllowed = True
             Return blnIsRegistryAccessAllowed
         Catch ex As Exception
@@ -2145,6 +2148,7 @@ ErrorHandler:
         Catch ex As Exception
 
             WriteToLog(Err.Number, Err.Description, mstrModuleName, "ZapSQLTable")
+            If Not (cnn1 Is Nothing) Then Call CloseDBConnectionEx(cnn1)
         End Try
 
         Return _ApplicationStatus
@@ -2225,7 +2229,7 @@ ErrorHandler:
         ' ---------------------------------------------------
         ' LOCAL VARIABLES
         ' ---------------------------------------------------
-        Dim objConnection As Object
+        Dim objConnection As Object = Nothing
         Try
             ' Tables are created only when CreateMDB makes a new file. ADOX fails on an existing
             ' file, so an existing database is never altered here.
@@ -2278,9 +2282,15 @@ ErrorHandler:
                 objConnection.execute("Create table [tblReportHostInputSettings] ([Domain Name] Text(255), [Report Name] Text(55), [Host Input Option] Number, [Profile Name] Text(150), [Profile Type] Number)", , 128S)
                 objConnection.execute("Create Table [tblHostsListForObjectEnum]     ([TaskName] Text(255), [Host Name] Text(255), [Report Name] Text(50), [Enum Object Type] Text(40),[HostOption] Number,[ProfileName] text(255))", , 128S)
                 objConnection.execute("Create Table [tblProfileComputerList] ([Profile Name] Text(150), [Profile Type] Number, [Domain Name] Text(255), [Host Name] Text(255))", , 128S)
+                CheckDB = True
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, mstrModuleName, "CheckDB")
+        Finally
+            If Not objConnection Is Nothing Then
+                If objConnection.State <> 0 Then objConnection.Close()
+                objConnection = Nothing
+            End If
         End Try
 
     End Function
