@@ -239,11 +239,11 @@ Partial Friend Class ReportExportForm
         ' If the SQL connection failed, ARsPr is still Nothing here and the error jumps to the
         ' cleanup label.
         ARsPr.Requery()
-        ' With no rows the method returns before the grid is touched.
+        ' With no rows the method goes to the closing steps before the grid is touched.
         If ARsPr.recordcount > 0 Then
 
         Else
-            Exit Sub
+            GoTo FillDGrid_Err
         End If
 
 
