@@ -132,6 +132,7 @@ Partial Friend Class ReportExportForm
         reportsConn = CreateObject("ADODB.Connection")
         rsTask = CreateObject("ADODB.Recordset")
         Dim tablePrefix As String = String.Empty
+        Try
         If DataAccessHelper.BackEndDatabase = 0 Then
             conn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSSAInfo.src", True))
             reportsConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & _dataHandler.DbName("Reports"))
@@ -156,8 +157,12 @@ Partial Friend Class ReportExportForm
             End If
             conn.Close()
         End If
-        ' The reports connection can be open even when the settings connection failed.
-        If reportsConn.State Then reportsConn.Close()
+        Finally
+            If rsTask.State Then rsTask.Close()
+            If conn.State Then conn.Close()
+            ' The reports connection can be open even when the settings connection failed.
+            If reportsConn.State Then reportsConn.Close()
+        End Try
         conn = Nothing
         rsTask = Nothing
         reportsConn = Nothing
