@@ -78,6 +78,8 @@ Partial Friend Class ReportExportForm
             ' The Catch has no Return, so the function returns False after logging.
             WriteToLogFile(ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), Err.Number, Err.Description, "Schedule", "PrepareSharedFoldersList", Nothing)
         Finally
+            If objRS IsNot Nothing AndAlso objRS.State <> 0 Then objRS.Close()
+            If objCon IsNot Nothing AndAlso objCon.State <> 0 Then objCon.Close()
             objRS = Nothing
             objCon = Nothing
         End Try
@@ -547,6 +549,7 @@ CreateFolderPermissionReportExit:
 CreateFolderPermissionReportError:
 
         WriteToLogFile(ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), Err.Number, Err.Description, "Schedule", "PrepareFolderPermissionsReport", Nothing)
+        If strValidateShareFolders = "Y" AndAlso ValidatorInfo.OpenValidatorStream IsNot Nothing Then ValidatorInfo.OpenValidatorStream.Close()
         ' Resuming at the exit label runs the cleanup after an error as well.
         Resume CreateFolderPermissionReportExit
 
