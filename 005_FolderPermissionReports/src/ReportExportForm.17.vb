@@ -31,6 +31,7 @@ ErrHand:
         DeleteTableRows = True
         Exit Function
 ErrHand:
+        Call CloseConnection(L_AccessConnection)
         DeleteTableRows = False
     End Function
     Public Function ZapSQLTable(ByVal Astr_TableName As String, ByVal Astr_DbName As String, Optional ByVal astrCondition As String = "") As Boolean
@@ -42,9 +43,10 @@ ErrHand:
                 L_AccessConnection.Execute("Delete from " & Astr_TableName & IIf(Len(astrCondition) > 0, " Where " & astrCondition, ""), , adExecuteNoRecords)
                 ZapSQLTable = True
             End If
-            CloseDBConnectionEx(L_AccessConnection)
         Catch ex As Exception
             WriteToLogFile(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), Err.Number, Err.Description, "Schedule", "ZapSQLTable", "")
+        Finally
+            CloseDBConnectionEx(L_AccessConnection)
         End Try
     End Function
     Private Sub HandleFormEvent(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.FontChanged
@@ -258,9 +260,9 @@ ErrHand:
             Dim row As DataRow = arkive.NewRow()
             row(0) = _taskName.ToString()
             row(1) = AstrReportName.ToString()
-            ' The ExportPath column receives the report category argument. The archive database
+            ' The ExportPath column receives the path argument. The archive database
             ' row is filled the same way.
-            row(2) = AstrReportCategory.ToString()
+            row(2) = astrPath.ToString()
             ' row(3) and row(4) come from these two lookups. The second lookup is keyed on the
             ' first one's result, so their order matters.
             GetRootCategory_For_StandardReports(AstrReportName.ToString(), strStandardrepcategory)
@@ -337,6 +339,7 @@ ErrHand:
                 objClsStreamWriter.Close()
             End Using
             FileClose(CInt(intfilecount))
+            ExportasCSVUsingdatatable = True
         Catch ex As Exception
             WriteToLogFile(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), Err.Number, Err.Description, "Schedule", "ExportasCSVUsingdatatable", "")
         End Try
@@ -359,7 +362,7 @@ ErrHand:
                     L_objRsArkhivetbl.AddNew()
                     L_objRsArkhivetbl("Archive Name").Value = _taskName.ToString()
                     L_objRsArkhivetbl("ServerReportName").Value = AstrReportName.ToString()
-                    L_objRsArkhivetbl("ExportPath").Value = AstrReportCategory.ToString()
+                    L_objRsArkhivetbl("ExportPath").Value = astrPath.ToString()
                     L_objRsArkhivetbl("ReportName").Value = strStandardrepcategory.ToString()
                     L_objRsArkhivetbl("ReportCategory").Value = strcategory.ToString()
                     L_objRsArkhivetbl("Exported Date").Value = AstrExportdate.ToString()
@@ -369,6 +372,9 @@ ErrHand:
             End If
         Catch ex As Exception
             WriteToLogFile(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), Err.Number, Err.Description, "Schedule", "MaintainHistoryInMDB", "")
+        Finally
+            Call CloseRecordset(L_objRsArkhivetbl, True)
+            Call CloseConnection(L_objConnArkivehive)
         End Try
     End Sub
 End Class
