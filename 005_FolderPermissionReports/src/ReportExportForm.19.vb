@@ -161,6 +161,7 @@ ErrorHandler:
 		lObj_Rs.Requery()
 		InitializeExportDetails(lObj_Rs, Me._reportSource("Export Format").value.ToString)
 Err_Handler:
+		If Err.Number <> 0 Then Call mGlob.WriteToLog(Err.Number, Err.Description, "Schedule", "GetExportOrEmailRecordSet")
 		On Error Resume Next
 		lObj_Rs.Close()
 		lObj_Conn.Close()
@@ -188,7 +189,7 @@ Err_Handler:
 		' current security settings.
 		Dim dSecurity As DirectorySecurity = dInfo.GetAccessControl()
 		' Add the FileSystemAccessRule to the security settings. 
-		dSecurity.AddAccessRule(New FileSystemAccessRule(New SecurityIdentifier(WellKnownSidType.WorldSid, Nothing), FileSystemRights.FullControl, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.InheritOnly, AccessControlType.Allow))
+		dSecurity.AddAccessRule(New FileSystemAccessRule(New SecurityIdentifier(WellKnownSidType.AuthenticatedUserSid, Nothing), FileSystemRights.Modify, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.InheritOnly, AccessControlType.Allow))
 		' Set the new access settings.
 		dInfo.SetAccessControl(dSecurity)
 	End Sub
@@ -208,6 +209,7 @@ Err_Handler:
 		Try
 			If Me.Visible = False Then Me.Visible = True
 			Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+			Me.CenterToScreen()
 
 		Catch ex As Exception
 			Call mGlob.WriteToLog(Err.Number, Err.Description, "Schedule", "ShowMenuItem_Click")
@@ -278,6 +280,7 @@ Err_Handler:
 		grd1 = Nothing
 
 OnError:
+		If Err.Number <> 0 Then Call mGlob.WriteToLog(Err.Number, Err.Description, "Schedule", "FillGridViewForEvalSQlExport")
 		On Error Resume Next
 		grd1 = Grd
 		lobjRs.Close()
