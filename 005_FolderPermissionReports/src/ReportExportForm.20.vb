@@ -60,6 +60,7 @@ Partial Friend Class ReportExportForm
                     If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         SE.ScheduleReportExportMDB(sqlformat, DatabasePath, SQLStatement)
                         SE.EndCustomExportprocess(sqlformat, String.Empty)
+                        result = True
                         Exit Try
                     End If
                 End If
@@ -114,6 +115,7 @@ Partial Friend Class ReportExportForm
                 End If
                 FilteredDict = Nothing
                 SE = Nothing
+                result = True
 
             End If
         Catch ex As Exception
