@@ -8,9 +8,9 @@ Partial Class ReportExportForm
 
     Private Sub ExportVulnerabilityReport(ByVal sendMailOption As String, ByVal mailServer As String, ByVal mailFrom As String, ByVal mailTo As String, ByVal mailCc As String, ByVal mailBcc As String, ByVal mailSubject As String, ByVal attachOption As String)
 
-        ' With On Error Resume Next, a failing step is skipped and the next line still runs, so
-        ' later steps can run after an earlier one has failed.
-        On Error Resume Next
+        ' With On Error GoTo 0, a failing step stops the export and the error is passed to the
+        ' caller, so later steps do not run after an earlier one has failed.
+        On Error GoTo 0
         Dim sharesListRequired As Boolean, usersListRequired As Boolean, printerFound As Boolean
         Dim printer As Object, reports As Object, selectedPrinter As String
         Dim domainOrHost As String = "", attachReport As Boolean, permissionTable As DataTable, printerEnumerator As System.Collections.IEnumerator
