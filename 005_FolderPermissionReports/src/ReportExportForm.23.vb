@@ -18,6 +18,7 @@ Partial Friend Class ReportExportForm
 		' This stays empty on Jet, so the source table is plain [tblAccountsList]. On SQL Server
 		' it becomes the tables prefix plus "Info", which is prefixed to "tblAccountsList".
 		Dim sSQLTablesName As String = String.Empty
+		Try
 		
 		If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 			cnInfo.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAInfo.src", True))
@@ -42,14 +43,19 @@ Partial Friend Class ReportExportForm
 				End While
 				rsAccountsList.Close()
 			End If
-			' cnInfo is closed only inside this block. cnVulnerabilitiesDb is closed separately
-			' below.
+			' cnInfo is closed here after the copy. Both connections are also closed below, even
+			' after an error.
 			cnInfo.Close()
 		End If
 		
+		Finally
+		If cnInfo.State Then
+			cnInfo.Close()
+		End If
 		If cnVulnerabilitiesDb.State Then
 			cnVulnerabilitiesDb.Close()
 		End If
+		End Try
 		cnInfo = Nothing
 		rsAccountsList = Nothing
 		cnVulnerabilitiesDb = Nothing
