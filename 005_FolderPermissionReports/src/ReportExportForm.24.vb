@@ -74,6 +74,8 @@ Partial Friend Class ReportExportForm
         Dim EnumeratedSharedFoldersList() As Object = Nothing
         Dim sMDBName As String
         Dim varEnumeratedSharedFoldersList() As String
+        Dim objConSrc As SqlConnection = Nothing
+        Dim objConDest As SqlConnection = Nothing
 
         ' Fills the local option variables above from the saved task settings for this server and
         ' scan path.
@@ -387,8 +389,8 @@ Partial Friend Class ReportExportForm
                     _sqlExporter.strUnitDisplayName = gstrAuditorModuleUnitDisplayName
 
                     ' Replaced by the initialised connections when the format is SQL.
-                    Dim objConSrc As New SqlConnection
-                    Dim objConDest As New SqlConnection
+                    objConSrc = New SqlConnection
+                    objConDest = New SqlConnection
 
                     If ExportFormat = "SQL" Then
 
@@ -468,7 +470,7 @@ Partial Friend Class ReportExportForm
                     ' then fails.
                     WriteToLogFile(ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), Err.Number, "SQL - Export - Query -" & Query, "Schedule", "PrepareFolderVulnerabilitiesReport", Nothing)
 
-                    Exporter.ScheduleReportExportSQL(ExportA, Query, strServer, ADConnectionManager.SQLServerName, ADConnectionManager.CurrentAuthMode, ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword, IIf(strUnknownAccounts = "True", True, False), Nothing, Nothing, lstBlankFoldersList, lstFoldersList, eList, False, Nothing, "", True)
+                    If Not IsNothing(Exporter) Then Exporter.ScheduleReportExportSQL(ExportA, Query, strServer, ADConnectionManager.SQLServerName, ADConnectionManager.CurrentAuthMode, ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword, IIf(strUnknownAccounts = "True", True, False), Nothing, Nothing, lstBlankFoldersList, lstFoldersList, eList, False, Nothing, "", True)
 
                     _lastDbName = sMDBName
                     _lastQuery = Query
@@ -523,7 +525,7 @@ Partial Friend Class ReportExportForm
             End If
 
             ' The export is finalised only when export was requested.
-            If strIsExportReport = "Y" Then Exporter.EndCustomExportprocess(ExportA, "")
+            If strIsExportReport = "Y" AndAlso Not IsNothing(Exporter) Then Exporter.EndCustomExportprocess(ExportA, "")
             ' Deletes the Email working folder and everything in it once export and mail are done.
             If IO.Directory.Exists(ReportExportFolderPath("Email")) Then IO.Directory.Delete(ReportExportFolderPath("Email"), True)
 
@@ -535,6 +537,10 @@ Partial Friend Class ReportExportForm
 Cleanup:
         If Not IsNothing(varSharedFoldersList) Then varSharedFoldersList = Nothing
         If Not IsNothing(EnumeratedSharedFoldersList) Then EnumeratedSharedFoldersList = Nothing
+
+        If strIsValidateShares = "Y" AndAlso Not IsNothing(ValidatorInfo.OpenValidatorStream) Then ValidatorInfo.OpenValidatorStream.Close()
+        If Not IsNothing(objConSrc) Then objConSrc.Dispose()
+        If Not IsNothing(objConDest) Then objConDest.Dispose()
 
         Permreports = Nothing
         ExportA = Nothing
