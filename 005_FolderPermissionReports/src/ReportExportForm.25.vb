@@ -279,6 +279,20 @@ ErrHandler:
             ' Exceptions are logged and swallowed. Outputs assigned before the failure keep their
             ' new values.
             mGlob.WriteToLog(Err.Number, Err.Description, "Schedule", "GetEmailforExport")
+            If Not rstMailID Is Nothing Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    Call CloseRecordset(rstMailID, True)
+                Else
+                    Call CloseRecordsetEx(rstMailID)
+                End If
+            End If
+            If Not lcnDB Is Nothing Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    Call CloseConnection(lcnDB)
+                Else
+                    Call CloseDBConnectionEx(lcnDB)
+                End If
+            End If
         End Try
 
     End Sub
