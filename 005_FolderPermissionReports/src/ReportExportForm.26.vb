@@ -70,10 +70,12 @@ Partial Friend Class ReportExportForm
                                 Do While Not adoRecSet.EOF
 
                                     name = String.Empty
-                                    ' A null Folder Path cannot convert to String, so reading
-                                    ' stops there.
-                                    name = adoRecSet("Folder Path").Value
-                                    oFolderPathColl.Add(name)
+                                    ' A null Folder Path cannot convert to String, so that row
+                                    ' is skipped.
+                                    If Not IsDBNull(adoRecSet("Folder Path").Value) Then
+                                        name = adoRecSet("Folder Path").Value
+                                        oFolderPathColl.Add(name)
+                                    End If
 
                                     adoRecSet.MoveNext()
                                 Loop
@@ -99,8 +101,10 @@ Partial Friend Class ReportExportForm
 
                                 Do While Not adoRecSet.EOF
                                     name = String.Empty
-                                    name = adoRecSet("Folder Path").Value
-                                    oFolderPathColl.Add(name)
+                                    If Not IsDBNull(adoRecSet("Folder Path").Value) Then
+                                        name = adoRecSet("Folder Path").Value
+                                        oFolderPathColl.Add(name)
+                                    End If
                                     adoRecSet.MoveNext()
                                 Loop
                             End If
@@ -116,6 +120,8 @@ Partial Friend Class ReportExportForm
 
             ' Inside Catch, Err holds the caught exception's number and text.
             mGlob.WriteToLog(Err.Number, Err.Description, "Schedule", "GetEmailforExport")
+            If Not adoRecSet Is Nothing AndAlso adoRecSet.State <> 0 Then adoRecSet.Close()
+            If Not adoConn Is Nothing AndAlso adoConn.State <> 0 Then adoConn.Close()
 
         End Try
 
