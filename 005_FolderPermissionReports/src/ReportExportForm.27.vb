@@ -139,6 +139,7 @@ Partial Friend Class ReportExportForm
 
                 Do While Not _reportSource.EOF
 
+                    reports = New NTFSAuditorManager.Reports
                     reports.GObj_DataHandler = _dataHandler
                     ADConnectionManager.BackEndDatabase = DataAccessHelper.BackEndDatabase
                     ADConnectionManager.SQLServerName = DataAccessHelper.SQLServerName
@@ -216,6 +217,7 @@ Partial Friend Class ReportExportForm
 
         Catch ex As Exception
             DataAccessHelper.WriteToLogFile(DataAccessHelper.ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), Err.Number, Err.Description, "Schedule", "CollectBuiltinPermissionsReport", Nothing)
+            If ValidatorInfo IsNot Nothing AndAlso ValidatorInfo.OpenStream IsNot Nothing Then ValidatorInfo.OpenStream.Close()
         End Try
 
     End Function
@@ -842,10 +844,11 @@ Partial Friend Class ReportExportForm
 
                                         ' Two connections are opened for each folder. Export
                                         ' happens only when the first is open, and both are
-                                        ' terminated after the folder is exported.
+                                        ' terminated once the folder is done.
                                         Sql_conn_Servercopy = _sqlExporter.InitializeSQlConnection(ReportType, Nothing)
                                         objConnectionEvalCustom = _sqlExporter.InitializeSQlConnection(ReportType, Nothing)
 
+                                        Try
                                         If Sql_conn_Servercopy.State = ConnectionState.Open Then
 
                                             If Not IsNothing(varEnumeratedSharedFoldersList) AndAlso Not mGlob.ISEmpty(Trim(strMailBodyQueryCustom)) Then
@@ -886,10 +889,11 @@ Partial Friend Class ReportExportForm
                                                 _sqlExporter.ExportDataGridContentsToSQL(ReportGrid, ReportName & " " & strStartIndex & " " & strEndIndex & " " & strLeafFolderName, DataAccessHelper.SQLExportTimeStamp, _taskName, Nothing)
                                             End If
 
+                                        End If
+                                        Finally
                                             _sqlExporter.TerminateSQlConnection(Sql_conn_Servercopy)
                                             _sqlExporter.TerminateSQlConnection(objConnectionEvalCustom)
-
-                                        End If
+                                        End Try
                                     End If
                                 Next
                             End If
@@ -918,9 +922,9 @@ Partial Friend Class ReportExportForm
 
                                         DataAccessHelper.WriteToLogFile(DataAccessHelper.ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), Err.Number, "SQL - Export - Query -" & sSQL_TblTaskInfo, "Schedule", "PrepareFolderPermissionsReportEx", Nothing)
 
-                                        objExporter.ScheduleReportExportSQL(objReportsExportInfo, sSQL_TblTaskInfo, strDbName, ADConnectionManager.SQLServerName, ADConnectionManager.CurrentAuthMode, ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword, CBool(IIf(IncludeHeading = "True", True, False)), Nothing, Nothing, arrCustomFields, arrCustomFields1, arrCustomFields2, False, Nothing, "", bIncludeSummary)
+                                        If strExportFormat <> "SQL" Then objExporter.ScheduleReportExportSQL(objReportsExportInfo, sSQL_TblTaskInfo, strDbName, ADConnectionManager.SQLServerName, ADConnectionManager.CurrentAuthMode, ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword, CBool(IIf(IncludeHeading = "True", True, False)), Nothing, Nothing, arrCustomFields, arrCustomFields1, arrCustomFields2, False, Nothing, "", bIncludeSummary)
 
-                                        If strExport = "Y" Then objExporter.EndCustomExportprocess(objReportsExportInfo, "")
+                                        If strExport = "Y" AndAlso strExportFormat <> "SQL" Then objExporter.EndCustomExportprocess(objReportsExportInfo, "")
 
                                         _lastDbName = DBName
                                         _lastQuery = sSQL_TblTaskInfo
@@ -1012,11 +1016,10 @@ Partial Friend Class ReportExportForm
                             If Not mGlob.GB_FullVersion = True Then
                                 _sqlExporter.ExportDataGridContentsToSQL(ReportGrid, ReportName, DataAccessHelper.SQLExportTimeStamp, _taskName, Nothing)
                             End If
-
-                            _sqlExporter.TerminateSQlConnection(ConnectObject_Server)
-                            _sqlExporter.TerminateSQlConnection(ConnectObject_ServerCopy)
                         End If
 
+                        _sqlExporter.TerminateSQlConnection(ConnectObject_Server)
+                        _sqlExporter.TerminateSQlConnection(ConnectObject_ServerCopy)
                     End If
 
                     sSQL_TblTaskInfo = ""
@@ -1072,7 +1075,7 @@ Partial Friend Class ReportExportForm
                     DataAccessHelper.WriteToLogFile(DataAccessHelper.ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), Err.Number, "SQL - Export - Query -" & sSQL_TblTaskInfo, "Schedule", "PrepareFolderPermissionsReportEx", Nothing)
 
                     ' On the SQL Server backend, the combined query is exported in one call.
-                    objExporter.ScheduleReportExportSQL(objReportsExportInfo, sSQL_TblTaskInfo, strDbName, ADConnectionManager.SQLServerName, ADConnectionManager.CurrentAuthMode, ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword, CBool(IIf(IncludeHeading = "True", True, False)), Nothing, Nothing, arrCustomFields, arrCustomFields1, arrCustomFields2, False, Nothing, "", bIncludeSummary)
+                    If strExportFormat <> "SQL" Then objExporter.ScheduleReportExportSQL(objReportsExportInfo, sSQL_TblTaskInfo, strDbName, ADConnectionManager.SQLServerName, ADConnectionManager.CurrentAuthMode, ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword, CBool(IIf(IncludeHeading = "True", True, False)), Nothing, Nothing, arrCustomFields, arrCustomFields1, arrCustomFields2, False, Nothing, "", bIncludeSummary)
 
                     _lastDbName = DBName
                     _lastQuery = sSQL_TblTaskInfo
@@ -1173,7 +1176,7 @@ Partial Friend Class ReportExportForm
             End If
 
             ' Non-219 exports are finished once here, after all folders have been written.
-            If ReportType <> "Report219" AndAlso strExport = "Y" Then
+            If ReportType <> "Report219" AndAlso strExport = "Y" AndAlso strExportFormat <> "SQL" Then
                 objExporter.EndCustomExportprocess(objReportsExportInfo, "")
             End If
 
