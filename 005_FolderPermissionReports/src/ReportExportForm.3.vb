@@ -93,7 +93,7 @@ Partial Friend Class ReportExportForm
             ADConnectionManager.CurrentAuthMode = CurrentAuthMode
             ' With no schedule rows, no config rows are added here and both lists stay empty
             ' for the collection below.
-            If Not scheduleRecordset.EOF Then
+            If Not RecordsetAtEnd(scheduleRecordset) Then
                 LblStatus.Text = "Collecting report settings..."
                 Refresh()
                 'Add a tblReportConfig record for each record in tblSchedules for this task
@@ -103,7 +103,7 @@ Partial Friend Class ReportExportForm
                 ' row, so its length always matches its counter.
                 _reportRows = 0  'Increment the array variable for assigning value
                 _pageIndex = 0
-                Do While Not scheduleRecordset.EOF
+                Do While Not RecordsetAtEnd(scheduleRecordset)
                     ' A Src Name with a backslash is a server, and the text after the first
                     ' backslash is its name. "DOM\FS01" gives "FS01" and the list entry
                     ' "\\FS01". A null Src Name counts as having no backslash.
@@ -139,7 +139,7 @@ Partial Friend Class ReportExportForm
                 Else
                     OpenRecordsetEx_WithLocation(_connection, criteriaRecordset, "Select Criteria2 from [" & ADConnectionManager.GetSQLTablesName() & "InfotblCriteria2] where TaskName =" & Quotes(_taskName) & " and ReportID = " & Quotes(_reportSource("Report Name").value), mGlob.CursorLocationEnum.adUseClient)
                 End If
-                Do While Not criteriaRecordset.EOF
+                Do While Not RecordsetAtEnd(criteriaRecordset)
                     ReDim criteriaValues(0) 'Reset the array for childnodes
                     ' Criteria2 holds a two-character prefix, a name, a backslash and a path.
                     ' For "SxFS01\Data" the name is "FS01" and nodePath is "SxData". Only a
@@ -269,5 +269,13 @@ Partial Friend Class ReportExportForm
             scheduleRecordset = Nothing
         End With
     End Sub
+
+    Private Function RecordsetAtEnd(ByVal recordset As Object) As Boolean
+        Try
+            Return recordset.EOF
+        Catch
+            Return True
+        End Try
+    End Function
 
 End Class
