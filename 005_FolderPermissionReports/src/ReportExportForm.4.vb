@@ -147,7 +147,9 @@ Partial Friend Class ReportExportForm
                             End If
                             profileRst.MoveNext()
                         End While
+                        profileRst.Close()
                     End If
+                    profileConn.Close()
                 End If
             End If
             ' This is set again because the block above is skipped when no schedule row was found.
