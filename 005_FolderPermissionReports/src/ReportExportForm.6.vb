@@ -6,9 +6,9 @@ Partial Friend Class ReportExportForm
     Inherits System.Windows.Forms.Form
 
     Private Sub RunReportJob(ByVal sendMail As String, ByVal notifyOption As String, ByVal mailServer As String, ByVal mailFrom As String, ByVal mailSubject As String, ByVal mailBody As String, ByVal mailTo As String, ByVal sendAsHtml As String)
-        ' Any runtime error moves on to the next statement, so a failed query, insert or export
-        ' never stops the job and later steps run with whatever state exists.
-        On Error Resume Next
+        ' Runtime errors are not suppressed, so a failed query, insert or export stops the job
+        ' and is passed to the caller.
+        On Error GoTo 0
         Dim isCriteriaRequired As Boolean
         Dim isOnlyDomainReport As Boolean
         Dim criteriaIndex As Short
