@@ -306,7 +306,6 @@ ErrHandle:
                         ExportReportInSchedule(lstr_ReportPrintName, CStr(Dirobj.DefaultQuery), gstrmain_profile, _dataHandler.Gstr_ExportPath, gstr_ExportFormat, lstr_HostDomain, "")
                     End If
                     If gstr_emailInclude = "Y" Then
-                        LblStatus.Text = "Emailing.." & Space(1) & lstr_ReportPrintName
                         If InStr(lstr_HostName, "\") = 0 Then
                             lstr_HostDomain = lstr_HostName
                         Else
@@ -318,6 +317,7 @@ ErrHandle:
                         Else
                             lstr_ReportPrintName = lstr_HostName & "-" & gstr_ReportName
                         End If
+                        LblStatus.Text = "Emailing.." & Space(1) & lstr_ReportPrintName
                         If gstr_emailOption = "Y" Then
                             v_flag = True
                         Else
