@@ -29,6 +29,7 @@ Public Class frmProcessingEvents
     Private IstobeClosed As Boolean = False
     Private strEachEventText As String = String.Empty
     Private strBackEndDatabase As String = String.Empty
+    Private blnListeningFailed As Boolean = False
 
     Private WithEvents objbgworker As System.ComponentModel.BackgroundWorker
 
@@ -53,8 +54,8 @@ Public Class frmProcessingEvents
     End Sub
     Private Sub objbgworker_Dowork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles objbgworker.DoWork
         Try
-            ' CancelAsync throws unless this is True. Because it is set only once DoWork runs, a
-            ' Cancel click before that point is caught and logged, and the form stays open.
+            ' CancelAsync throws unless this is True. It is also set when the worker is created,
+            ' so a Cancel click before DoWork runs is supported.
             objbgworker.WorkerSupportsCancellation = True
             FetchandCollectData()
 
@@ -130,7 +131,7 @@ Public Class frmProcessingEvents
                         ExecutionOfEventQuery(strEventQuery)
                     End If
                 End If
-                Me.Close()
+                Me.Invoke(New MethodInvoker(AddressOf Me.Close))
             Catch objException As Exception
                 mGlob.WriteToLog(Err.Number, objException.Message(), mGlob.gstrModuleName, "objbgworker_Dowork")
             End Try
@@ -150,7 +151,7 @@ Public Class frmProcessingEvents
         Dim dLimit As Double
         Dim eachEventnum() As String = Nothing
         Try
-            txtProgress.Text = "Constructing event query... "
+            Me.Invoke(New MethodInvoker(Sub() txtProgress.Text = "Constructing event query... "))
             If strEachEventID <> "" Then
                 ' Comma-separated IDs become an OR chain: "4663,4660" gives "EventID=4663 or
                 ' EventID=4660". The pieces are used as given, without trimming.
@@ -186,16 +187,14 @@ Public Class frmProcessingEvents
             ElseIf strTimeSpan = "Last30days" Then
                 dLimit = 2592000000.0
             ElseIf strTimeSpan = "Customrange" Then
-                ' The date comes from one field and the time from another. Only the time is
-                ' converted to UTC before the "Z" suffix is added; at UTC+2, 09:00:00 local
+                ' The date comes from one field and the time from another. The two are combined
+                ' and converted to UTC before the "Z" suffix is added; at UTC+2, 09:00:00 local
                 ' becomes 07:00:00. The .000 and .999 fractions make both the start and end
                 ' seconds inclusive.
-                CustomFromtimeandDate = DateTime.Parse(strFromDateaandTime).ToString("yyyy-MM-dd")
-                Dim StdCustomFromtimeandDate As DateTime = DateTime.Parse(strFromTimeSpan).ToUniversalTime
-                CustomFromtimeandDate = CustomFromtimeandDate & "T" & StdCustomFromtimeandDate.ToString("HH:mm:ss") & ".000Z"
-                CustomToDateandTime = DateTime.Parse(strToDateandTime).ToString("yyyy-MM-dd")
-                Dim StdCustomToDateandTime As DateTime = DateTime.Parse(strToDateandTimeSpan).ToUniversalTime
-                CustomToDateandTime = CustomToDateandTime & "T" & StdCustomToDateandTime.ToString("HH:mm:ss") & ".999Z"
+                Dim StdCustomFromtimeandDate As DateTime = DateTime.Parse(strFromDateaandTime).Date.Add(DateTime.Parse(strFromTimeSpan).TimeOfDay).ToUniversalTime
+                CustomFromtimeandDate = StdCustomFromtimeandDate.ToString("yyyy-MM-dd") & "T" & StdCustomFromtimeandDate.ToString("HH:mm:ss") & ".000Z"
+                Dim StdCustomToDateandTime As DateTime = DateTime.Parse(strToDateandTime).Date.Add(DateTime.Parse(strToDateandTimeSpan).TimeOfDay).ToUniversalTime
+                CustomToDateandTime = StdCustomToDateandTime.ToString("yyyy-MM-dd") & "T" & StdCustomToDateandTime.ToString("HH:mm:ss") & ".999Z"
             End If
             ' Any other strTimeSpan value, including the empty one left when there are no
             ' arguments, leaves strXMLQuery empty, so FetchandCollectData skips execution and just
@@ -208,10 +207,16 @@ Public Class frmProcessingEvents
                 ' The XPath sits inside XML, so "<=" and ">=" must be written as &lt;= and &gt;=.
                 strXMLQuery = String.Format("<QueryList><Query Id= ""0"" Path=""Security""><Select Path=""{0}"">*[System[({1}) and TimeCreated[timediff(@SystemTime) &lt;= {2}]]]</Select></Query></QueryList>", "Security", FinalEventIDs, dLimit.ToString)
             ElseIf strTimeSpan = "Anytime" Then
-                strXMLQuery = String.Format("<QueryList><Query Id=""0"" Path=""Security""><Select Path=""{0}"">*[System[({1})]]</Select></Query></QueryList>", "Security", FinalEventIDs)
+                If FinalEventIDs = "" Then
+                    strXMLQuery = String.Format("<QueryList><Query Id=""0"" Path=""Security""><Select Path=""{0}"">*</Select></Query></QueryList>", "Security")
+                Else
+                    strXMLQuery = String.Format("<QueryList><Query Id=""0"" Path=""Security""><Select Path=""{0}"">*[System[({1})]]</Select></Query></QueryList>", "Security", FinalEventIDs)
+                End If
             ElseIf strTimeSpan = "Customrange" Then
                 strXMLQuery = String.Format("<QueryList><Query Id=""0"" Path=""Security""><Select Path=""{0}"">*[System[({1}) and TimeCreated[@SystemTime&gt;='{2}' and @SystemTime&lt;='{3}']]]</Select></Query></QueryList>", "Security", FinalEventIDs, CustomFromtimeandDate, CustomToDateandTime)
             End If
+            ' With no event IDs the time ranges keep only their time condition.
+            strXMLQuery = strXMLQuery.Replace("System[() and ", "System[")
         Catch objException As Exception
             mGlob.WriteToLog(Err.Number, objException.Message(), MetroFormName, "ConstructEventLogQuery")
         End Try
@@ -230,8 +235,12 @@ Public Class frmProcessingEvents
             strEachEventText = xmlQuery
 
             StartListeningForEventsFromXML()
-            txtProgress.Text = "Completing the data collection... "
-            MessageBox.Show(Me, "Data Collection completed successfully.", "NTFS Change Auditor", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Me.Invoke(New MethodInvoker(Sub() txtProgress.Text = "Completing the data collection... "))
+            If blnListeningFailed Then
+                MessageBox.Show(Me, "Data Collection failed.", "NTFS Change Auditor", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Else
+                MessageBox.Show(Me, "Data Collection completed successfully.", "NTFS Change Auditor", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            End If
         Catch objException As Exception
             mGlob.WriteToLog(Err.Number, objException.Message(), MetroFormName, "ExecutionOfEventQuery")
         End Try
@@ -245,8 +254,8 @@ Public Class frmProcessingEvents
         Try
             Dim lstEventLogSettings As List(Of NTFSSecurityManagementSuiteCommon.Channel.ListenerMissionSettings) = GetListenerMissionDetails()
             InitializeDefaultEventInfo(lstEventLogSettings)
-            EventLogListening.StatusText = txtProgress.Text
-            txtProgress.Text = "Collecting Event Information... "
+            EventLogListening.StatusText = CStr(Me.Invoke(New Func(Of String)(Function() txtProgress.Text)))
+            Me.Invoke(New MethodInvoker(Sub() txtProgress.Text = "Collecting Event Information... "))
             If lstEventLogSettings IsNot Nothing AndAlso lstEventLogSettings.Count > 0 Then
 
                 ' Parallel.ForEach runs one call per mission concurrently and returns only after
@@ -327,6 +336,7 @@ Public Class frmProcessingEvents
             mGlob.WriteToLog(Err.Number, objException.Message(), MetroFormName, "StartParalleEventTasking")
         Catch objException As Exception
             mGlob.WriteToLog(Err.Number, objException.Message(), MetroFormName, "StartParalellEventTasking")
+            blnListeningFailed = True
         End Try
     End Sub
 
@@ -402,6 +412,7 @@ Public Class frmProcessingEvents
         Try
             If IsNothing(objbgworker) Then
                 objbgworker = New System.ComponentModel.BackgroundWorker
+                objbgworker.WorkerSupportsCancellation = True
             End If
             objbgworker.RunWorkerAsync()
         Catch objException As Exception
@@ -419,7 +430,7 @@ Public Class frmProcessingEvents
                 objScheduleTigger.EnableSchedule = True
                 objScheduleTigger.ScheduleRunType = ScheduleTaskRunType.Once
                 ' The trigger is a single run starting now.
-                objScheduleTigger.StartDateTime = Convert.ToDateTime(DateTime.Now.ToString(), System.Globalization.CultureInfo.InvariantCulture)
+                objScheduleTigger.StartDateTime = DateTime.Now
                 objSchedulerSetting.Triggers.Add(objScheduleTigger)
                 objSchedulerSetting.ScheduleTaskName = strTaskName
                 objSchedulerSetting.UserName = strUserName    'provide direct username.
