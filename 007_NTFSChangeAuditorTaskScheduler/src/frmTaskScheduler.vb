@@ -447,11 +447,10 @@ Public Class frmTaskScheduler
                     _schedulestartTime = _schedulestartTime & " PM"
                 End If
                 strCommands = _schedulestartTime.Split(":")
-                ' Only the first two colon-separated parts are kept, rejoined as "hour: rest". For
-                ' example, "10:30 AM" becomes "10: 30 AM". With a second colon, anything after it
-                ' is dropped, including the marker. With no colon, strCommands(1) throws, so
-                ' Every, Weekdays and UserNameForTask stay empty.
-                _schedulestartTime = strCommands(0) & ": " & strCommands(1)
+                ' All colon-separated parts are kept and rejoined with colons only. For example,
+                ' "10:30:00 PM" stays "10:30:00 PM", keeping the seconds and the marker. With no
+                ' colon, strCommands(1) throws, so Every, Weekdays and UserNameForTask stay empty.
+                _schedulestartTime = strCommands(0) & ":" & strCommands(1) & If(strCommands.Length > 2, ":" & String.Join(":", strCommands, 2, strCommands.Length - 2), "")
                 _every = arrSelectedEvents(11).Trim
                 _weekdays = arrSelectedEvents(12).Trim
                 _userNameForTask = arrSelectedEvents(13).Trim
@@ -484,9 +483,8 @@ Public Class frmTaskScheduler
             ' "SRV01" give "Pelvera_Ntfsca_CORP_SRV01", so a rerun for the same server reuses the
             ' same task name and XML row.
             _TaskName = String.Format("{0}_{1}_{2}", "Pelvera_Ntfsca", _DomainName, _HostName)
-            ' taskPass is filled ByRef only when SaveSettings returns a message. Exceptions inside
-            ' CreateScheduleTask are logged there and not rethrown, so only that message stops the
-            ' steps below.
+            ' taskPass is filled ByRef when SaveSettings returns a message or when an exception
+            ' inside CreateScheduleTask is logged there, so either one stops the steps below.
             CreateScheduleTask(_scheduleType, _schedulestartTime, [Every], _weekdays, _userNameForTask, _passwordForTask, _TaskName, taskPass)
             'This is because the task scheduler does not create the task. Please give the appropriate password.
             If taskPass <> "" Then
@@ -626,9 +624,11 @@ Public Class frmTaskScheduler
                     mGlob.WriteToLog(Err.Number, taskPassCode, moduleName, "Task does not created.")
                 End If
             Catch ex As Exception
+                taskPass = ex.Message
                 mGlob.WriteToLog(Err.Number, ex.Message, moduleName, "CreateScheduleTask - 1")
             End Try
         Catch ex As Exception
+            taskPass = ex.Message
             mGlob.WriteToLog(Err.Number, ex.Message, moduleName, "CreateScheduleTask")
         End Try
     End Sub
