@@ -93,7 +93,7 @@ Friend Class GridViewEnhancer
 
                     ' The last row has no next row, so no bottom line is drawn here.
                     If e.RowIndex < DGridView.Rows.Count - 1 Then
-                        If DGridView.Rows(e.RowIndex + 1).Cells(ColumnIndex).Value.ToString <> e.Value.ToString Then
+                        If Convert.ToString(DGridView.Rows(e.RowIndex + 1).Cells(ColumnIndex).Value) <> Convert.ToString(e.Value) Then
                             e.Graphics.DrawLine(LinePen, e.CellBounds.Left, e.CellBounds.Bottom - 1, e.CellBounds.Right - 1, e.CellBounds.Bottom - 1)
                         End If
                     End If
@@ -104,7 +104,7 @@ Friend Class GridViewEnhancer
                         Dim i As Integer
                         For i = ColumnIndex - 1 To 0 Step -1
                             If e.RowIndex < DGridView.Rows.Count - 1 Then
-                                If ((e.ColumnIndex > 0) AndAlso (DGridView.Rows(e.RowIndex + 1).Cells(i).Value.ToString <> DGridView.Rows(e.RowIndex).Cells(i).Value.ToString)) Then
+                                If ((e.ColumnIndex > 0) AndAlso (Convert.ToString(DGridView.Rows(e.RowIndex + 1).Cells(i).Value) <> Convert.ToString(DGridView.Rows(e.RowIndex).Cells(i).Value))) Then
                                     e.Graphics.DrawLine(LinePen, e.CellBounds.Left, e.CellBounds.Bottom - 1, e.CellBounds.Right - 1, e.CellBounds.Bottom - 1)
                                     Exit For
                                 End If
@@ -116,7 +116,7 @@ Friend Class GridViewEnhancer
 
                     If Not (e.Value Is Nothing) Then
 
-                        If e.RowIndex > 0 AndAlso (DGridView.Rows(e.RowIndex - 1).Cells(ColumnIndex).Value.ToString = e.Value.ToString) Then
+                        If e.RowIndex > 0 AndAlso (Convert.ToString(DGridView.Rows(e.RowIndex - 1).Cells(ColumnIndex).Value) = Convert.ToString(e.Value)) Then
                         Else
                             ' Text is shown only on the first row of a run. It is always drawn in
                             ' black, whatever the cell style's ForeColor.
@@ -130,7 +130,7 @@ Friend Class GridViewEnhancer
                             Dim i As Integer
                             For i = ColumnIndex - 1 To 0 Step -1
                                 If e.RowIndex > 0 Then
-                                    If ((DGridView.Rows(e.RowIndex - 1).Cells(i).Value.ToString = DGridView.Rows(e.RowIndex).Cells(i).Value.ToString)) Then
+                                    If ((Convert.ToString(DGridView.Rows(e.RowIndex - 1).Cells(i).Value) = Convert.ToString(DGridView.Rows(e.RowIndex).Cells(i).Value))) Then
                                         Continue For
                                     End If
                                 End If
