@@ -102,14 +102,13 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
 
                     Select Case p_Operation
                         Case AppConstants.EntryAction.Add
-                            ' Here the whole EventID string is checked as one ID, so "5140,5142"
-                            ' is looked up as a single value. If it already exists, no case
-                            ' returns and the result is False. A new host is added here without
-                            ' comparing against m_ComputerLimit.
+                            ' Here each comma-separated ID in the EventID string is checked. If
+                            ' any already exists, no case returns and the result is False. A new
+                            ' host is added here without comparing against m_ComputerLimit.
                             If Not p_ClearButtonClicked Then
                                 If Not l_ListenerMissionSettings Is Nothing Then
                                     With l_ListenerMissionSettings
-                                        If Not IsEventIDExists(p_EventInfoForAlerts.EventID, .EventIDInfo) Then
+                                        If Not p_EventInfoForAlerts.EventID.Split(",").Any(Function(l_ID) IsEventIDExists(l_ID, .EventIDInfo)) Then
                                             .UserName = p_HostInfo.UserName
                                             .Password = p_HostInfo.AuthInfo
                                             .DCInputOption = p_HostInfo.DCNameInputOption
@@ -303,7 +302,9 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                     Dim l_EventIDSpecDetails As List(Of EventInfoSpecification) = New List(Of EventInfoSpecification)
                     l_EventIDSpecDetails.AddRange(GetEventIDSpecificDetails(p_EventInfoForAlerts, .HostName))
 
-                    m_MissionSettings.Add(New ListenerMissionSettings(.HostName, .DomainName, .UserName, l_EventIDSpecDetails, .DCNameInputOption))
+                    Dim l_NewSettings As New ListenerMissionSettings(.HostName, .DomainName, .UserName, l_EventIDSpecDetails, .DCNameInputOption)
+                    l_NewSettings.Password = .AuthInfo
+                    m_MissionSettings.Add(l_NewSettings)
                 End With
             End If
         End Sub
