@@ -80,7 +80,7 @@ Public Class CustomView
     End Sub
 
     Private Sub CustomView_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-
+        OkButton.Enabled = FileNameTextBox.TextLength <> 0
     End Sub
 End Class
 End Namespace
