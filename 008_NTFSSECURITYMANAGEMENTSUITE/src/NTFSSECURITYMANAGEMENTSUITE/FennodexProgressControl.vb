@@ -18,6 +18,9 @@ Public Class FennodexProgressControl
     End Property
 
     Public Sub Initialize()
+        _count = 0
+        _filledBlocks = 0
+        _lastPercent = 0
         ' Clearing the columns first lets repeated calls start from an empty grid.
         My.Forms.MainForm.fennodexProgBar.ColumnCount = 0
         My.Forms.MainForm.fennodexProgBar.RowCount = 1
