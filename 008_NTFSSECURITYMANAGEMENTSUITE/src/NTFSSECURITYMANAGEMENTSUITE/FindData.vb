@@ -108,6 +108,7 @@ Public Class FindData
             If GetInputState() Then Application.DoEvents()
             nColumn = 0
             Do While nColumn < mobjGrid.ColumnCount And mbStillSearching = True
+                strCellData = ""
                 strCellData = LCase(mobjGrid.Rows(nRow).Cells(nColumn).Value.ToString())
                 If GetInputState() Then Application.DoEvents()
                 If FullInStr(strCellData, msFindWhat) = True Then
@@ -136,22 +137,24 @@ Public Class FindData
     ''' </summary>
     Private Function FullInStr(ByVal SrchStg As String, ByVal MSrch As String) As Boolean
         Dim InPtr As Object, IPOff As Object, ctr As Int16, JustPassed As Boolean, ctr2 As Int16
-        ' Wrapping each star in + lets Split keep the stars as their own tokens.
-        MSrch = Replace(MSrch, "*", "+*+")
-        If Left(MSrch, 1) = "+" Then
+        Dim nStart As Integer = 1
+        ' Wrapping each star in a null character lets Split keep the stars as their own tokens.
+        MSrch = Replace(MSrch, "*", vbNullChar & "*" & vbNullChar)
+        If Left(MSrch, 1) = vbNullChar Then
             MSrch = Mid(MSrch, 2)
         End If
-        If Right(MSrch, 1) = "+" Then
+        If Right(MSrch, 1) = vbNullChar Then
             MSrch = Left(MSrch, Len(MSrch) - 1)
         End If
-        InPtr = Split(MSrch, "+")
+        InPtr = Split(MSrch, vbNullChar)
         ReDim IPOff(UBound(InPtr))
         For ctr = 0 To UBound(InPtr)
             IPOff(ctr) = "*"
         Next
         For ctr = 0 To UBound(InPtr)
             If InPtr(ctr) <> "*" And Not IsNothing(InPtr(ctr)) Then
-                IPOff(ctr) = InStr(SrchStg, CStr(InPtr(ctr)))
+                IPOff(ctr) = InStr(nStart, SrchStg, CStr(InPtr(ctr)))
+                If IPOff(ctr) > 0 Then nStart = IPOff(ctr) + Len(CStr(InPtr(ctr)))
                 If ctr = 0 Then
                     If Left(SrchStg, Len(InPtr(ctr))) <> InPtr(ctr) Then
                         IPOff(ctr) = -1 'The search phase must be at the beginning and isn't : Doesn't qualify as a match
