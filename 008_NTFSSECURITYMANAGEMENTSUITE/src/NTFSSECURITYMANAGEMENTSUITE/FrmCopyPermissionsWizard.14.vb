@@ -371,7 +371,9 @@ Filterowners4:
                 ' it displays as "ReadAndExecute".
                 _accessRights = FileSystemRights.ReadData Or FileSystemRights.ReadExtendedAttributes Or FileSystemRights.ExecuteFile Or FileSystemRights.ReadAttributes Or FileSystemRights.ReadPermissions Or FileSystemRights.Synchronize
 
-            ElseIf objright.FileSystemRights = 270467583 Or objright.FileSystemRights = -535625281 Then
+            ElseIf objright.FileSystemRights = 270467583 Then
+                _accessRights = FileSystemRights.FullControl
+            ElseIf objright.FileSystemRights = -535625281 Then
                 _accessRights = FileSystemRights.Modify
 
             Else
