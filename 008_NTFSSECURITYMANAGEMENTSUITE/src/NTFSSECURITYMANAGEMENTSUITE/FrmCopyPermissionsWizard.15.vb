@@ -126,6 +126,8 @@ Partial Public Class FrmCopyPermissionsWizard
                     End If
 
                 End If
+                ' The collection above has finished when StartProcess returns, so the dialog is released.
+                FileServerForm.Dispose()
                 FileServerForm = Nothing
             ElseIf e.ColumnIndex = 2 AndAlso e.RowIndex <> 0 AndAlso SourceGrid.Rows.Count > 1 Then
                 SourceGrid.Rows.RemoveAt(e.RowIndex)
