@@ -66,7 +66,7 @@ Partial Public Class FrmCopyPermissionsWizard
                 ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     conHostsForObjectEnum.Execute("Delete from [PermissionManagertblCopyHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportAccessType), , CShort(128))
 
-                    bolOpenRecordsetAddNewSuccess = mGlob.OpenRecordsetEx(conHostsForObjectEnum, recHostsForObjectEnum, "Select * from [PermissionManagertblHostsListForObjectEnum] where 1=2")
+                    bolOpenRecordsetAddNewSuccess = mGlob.OpenRecordsetEx(conHostsForObjectEnum, recHostsForObjectEnum, "Select * from [PermissionManagertblCopyHostsListForObjectEnum] where 1=2")
                 End If
 
                 ' The delete has already run, so if the recordset fails to open, the task has no
@@ -104,6 +104,7 @@ Partial Public Class FrmCopyPermissionsWizard
             ' Inside a Catch block VB fills Err from the exception, so Err.Number and
             ' Err.Description describe the failure caught here.
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmCopyPermissionWizard", "AddHostsForPermissionsReportsInDBInteractiveScanProfile")
+            If bolIsDBOpen Then CloseHostsForObjectEnum(recHostsForObjectEnum, conHostsForObjectEnum, bolOpenRecordsetAddNewSuccess)
         End Try
     End Sub
     '==========================================================================
@@ -173,6 +174,7 @@ Partial Public Class FrmCopyPermissionsWizard
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmCopyPermissionWizard", "AddAccountProfileToDBUserEnumeration")
+            If bolIsDBOpen Then CloseHostsForObjectEnum(recHostsForObjectEnum, conHostsForObjectEnum, bolOpenRecordsetAddNewSuccess)
         End Try
     End Sub
 
@@ -380,6 +382,20 @@ Partial Public Class FrmCopyPermissionsWizard
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmCopyPermissionWizard", "AddServersForPermissionsReportsInDBInteractive")
+            If bolIsDBOpen Then CloseHostsForObjectEnum(recHostsForObjectEnum, conHostsForObjectEnum, bolOpenRecordsetAddNewSuccess)
+        End Try
+    End Sub
+
+    Private Sub CloseHostsForObjectEnum(ByRef recHostsForObjectEnum As Object, ByRef conHostsForObjectEnum As Object, ByVal bolRecordsetOpen As Boolean)
+        Try
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                If bolRecordsetOpen Then ReportHelpers.CloseRecordset(recHostsForObjectEnum, True)
+                ReportHelpers.CloseConnection(conHostsForObjectEnum)
+            Else
+                If bolRecordsetOpen Then ReportHelpers.CloseRecordsetEx(recHostsForObjectEnum)
+                ReportHelpers.CloseDBConnectionEx(conHostsForObjectEnum)
+            End If
+        Catch
         End Try
     End Sub
 End Class
