@@ -225,16 +225,19 @@ Partial Public Class FrmCopyPermissionsWizard
                         ' The row's Tag holds the folder's domain name.
                         SFDomain = objsourceFolder.Rows(rowcount).Tag
                         'using sharedFolderInfo instance and through chash to get the user specified values in the scope window
+                        para = Nothing
                         para = CType(sfDomane.Item(LCase(strFolderPath)), SharedFolderInfo)
                         ' Scope is looked up by the lower-cased path. A missing key raises an
-                        ' error that Resume Next skips, so para keeps the previous row's value,
-                        ' which is Nothing on the first row.
+                        ' error that Resume Next skips, so para stays Nothing.
                         If Not para Is Nothing Then
                             bolSelectedSFlagInDB = para.IncludeSubFolders
                             intFolderLevel = para.SubFolderLevel
                         Else
-                            ' Without a scope entry, the include-subfolders flag comes from the
-                            ' grid's fourth column when the row has more than three cells.
+                            ' Without a scope entry, the flag and level are False and 0, or come
+                            ' from the grid's fourth and fifth columns when the row has more than
+                            ' three cells.
+                            bolSelectedSFlagInDB = False
+                            intFolderLevel = 0
                             If objsourceFolder.Rows(rowcount).Cells.Count > 3 Then
                                 bolSelectedSFlagInDB = objsourceFolder.Rows(rowcount).Cells(3).Value
                             End If
@@ -244,7 +247,6 @@ Partial Public Class FrmCopyPermissionsWizard
                                 Else
                                     intFolderLevel = objsourceFolder.Rows(rowcount).Cells(4).Value
                                 End If
-                                intFolderLevel = 0
                             End If
                         End If
                         objrecordset.AddNew()
@@ -325,12 +327,16 @@ Partial Public Class FrmCopyPermissionsWizard
                         strServerName = Mid(strFolderPath, 3, InStr(3, strFolderPath, "\") - 3)
                         SFDomain = objsourceFolder.Rows(rowcount).Tag
                         'using sharedFolderInfo instance and through chash to get the user specified values in the scope window
+                        para = Nothing
                         para = CType(sfDomane.Item(LCase(strFolderPath)), SharedFolderInfo)
-                        ' When no scope entry is found, the flag and level keep the values from
-                        ' the previous row, or False and 0 before any row has set them.
+                        ' When no scope entry is found, the flag and level are saved as False
+                        ' and 0.
                         If Not para Is Nothing Then
                             bolSelectedSFlagInDB = para.IncludeSubFolders
                             intFolderLevel = para.SubFolderLevel
+                        Else
+                            bolSelectedSFlagInDB = False
+                            intFolderLevel = 0
                         End If
                         objrecordset.AddNew()
                         objrecordset("TaskName").Value = strTaskName
