@@ -94,11 +94,19 @@ Public Class HighlightErrors
     Private Sub chklbErrors_ItemCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemCheckEventArgs) Handles ErrorsListBox.ItemCheck
 
         ErrorsListBox.Update()
-        If (ErrorsListBox.CheckedItems.Count = ErrorsListBox.Items.Count) Then
+        Dim checkedCount As Integer = ErrorsListBox.CheckedItems.Count
+        If e.CurrentValue = CheckState.Unchecked AndAlso e.NewValue <> CheckState.Unchecked Then
+            checkedCount += 1
+        ElseIf e.CurrentValue <> CheckState.Unchecked AndAlso e.NewValue = CheckState.Unchecked Then
+            checkedCount -= 1
+        End If
+        RemoveHandler SelectAllCheckBox.CheckedChanged, AddressOf chkSelectAllCheckedChanged
+        If (checkedCount = ErrorsListBox.Items.Count) Then
             SelectAllCheckBox.Checked = True
         Else
             SelectAllCheckBox.Checked = False
         End If
+        AddHandler SelectAllCheckBox.CheckedChanged, AddressOf chkSelectAllCheckedChanged
 
     End Sub
 
