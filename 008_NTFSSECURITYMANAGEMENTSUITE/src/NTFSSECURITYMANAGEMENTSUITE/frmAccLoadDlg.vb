@@ -1000,6 +1000,7 @@ Public Class frmAccLoadDlg
 
                     If objNode.Tag = "scanserver" Then
                         If objNode.Parent IsNot Nothing Then
+                            _strServerName = objNode.Text
                             Dim strServerName As String
                             Dim strWKSName As String
                             Dim strDomainName As String
@@ -1055,6 +1056,7 @@ Public Class frmAccLoadDlg
 
         If SubNode.Tag = "scanserver" Then
             If SubNode.Parent IsNot Nothing Then
+                _strServerName = SubNode.Text
                 Dim strServerName As String
                 Dim strWKSName As String
                 Dim strDomainName As String
@@ -1148,8 +1150,8 @@ Public Class frmAccLoadDlg
                 objnode.Nodes("User").SelectedImageKey = "dots"
 
             End If
-            If tvwUserListServers.Nodes.ContainsKey("SCAN USER") Then
-                tvwUserListServers.Nodes.Item("SCAN USER").Expand()
+            If tvw.Nodes.ContainsKey("SCAN USER") Then
+                tvw.Nodes.Item("SCAN USER").Expand()
             End If
         Catch ex As Exception
             Call mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "LoadExitingUserprofiles")
@@ -1534,6 +1536,7 @@ Public Class frmAccLoadDlg
             End If
             ReportHelpers.FillTreeWithDomainsEXWithSeperator(tvwUserListServers, False, False, "computers", False)
         Catch ex As Exception
+            Call mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "rdADRadio")
         End Try
     End Sub
 
