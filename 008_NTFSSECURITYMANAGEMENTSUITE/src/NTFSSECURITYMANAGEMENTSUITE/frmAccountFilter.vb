@@ -251,7 +251,9 @@ Public Class frmAccountFilter
                 ' Must run before the member-server search. LoadDCAllAccountsFiltered clears the
                 ' grid first, and LoadAllAccountsListFiltered then merges onto its result.
                 LoadDCAllAccountsFiltered(AccountsGrid, strSelectedUserGrp, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), strSearchKey)
-                LoadAllAccountsListFiltered(AccountsGrid, strMemberServers, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), strSearchKey)
+                If SelServerNames.Keys.Count > 0 Then
+                    LoadAllAccountsListFiltered(AccountsGrid, strMemberServers, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), strSearchKey)
+                End If
             Else
                 'Load all by clearing the filter
                 For Each key1 In SelectedDC.Keys
@@ -260,8 +262,8 @@ Public Class frmAccountFilter
                 If strSelectedUserGrp.EndsWith(",") Then
                     strSelectedUserGrp = strSelectedUserGrp.Remove(strSelectedUserGrp.Length - 1, 1)
                 End If
-                ' The unfiltered loaders merge with the current grid, which still holds the rows
-                ' of the previous search.
+                ' The unfiltered loaders merge with the current grid, so it is emptied first.
+                AccountsGrid.DataSource = Nothing
                 LoadDCAllAccountsListToListView(AccountsGrid, strSelectedUserGrp, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
                 For Each key2 In SelServerNames.Keys
                     strMemberServers = strMemberServers & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & key2) & ","
@@ -269,7 +271,9 @@ Public Class frmAccountFilter
                 If strMemberServers.EndsWith(",") Then
                     strMemberServers = strMemberServers.Remove(strMemberServers.Length - 1, 1)
                 End If
-                LoadAllAccountsListToListView(AccountsGrid, strMemberServers, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                If SelServerNames.Keys.Count > 0 Then
+                    LoadAllAccountsListToListView(AccountsGrid, strMemberServers, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                End If
             End If
             SetNoItemCaption()
         Catch ex As Exception
@@ -337,9 +341,10 @@ Public Class frmAccountFilter
     Private Sub tsbClear_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ClearButton.Click
         Dim strSelectedUserGrp As String
         Try
-            ' Clearing the box does not empty the grid. Each load below merges onto the rows
-            ' currently shown.
+            ' The grid is emptied first. Each load below merges onto the rows of the loads
+            ' before it.
             SearchKeyTextBox.Clear()
+            AccountsGrid.DataSource = Nothing
             ''Load All user and Group Accounts
             For Each key In SelectedDC.Keys
                 ' One query is run per key, each with a single-item IN list.
@@ -350,6 +355,7 @@ Public Class frmAccountFilter
                 strSelectedUserGrp = NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & key1)
                 LoadAllAccountsListToListView(AccountsGrid, strSelectedUserGrp, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
             Next
+            SetNoItemCaption()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, ModuleString, "tsbClear.Click")
         End Try
