@@ -289,10 +289,10 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
         DataGridViewCellStyle1.WrapMode = System.Windows.Forms.DataGridViewTriState.[False]
         Me.SelectedAccountsGrid.DefaultCellStyle = DataGridViewCellStyle1
         Me.SelectedAccountsGrid.GridColor = System.Drawing.SystemColors.ControlLightLight
-        Me.SelectedAccountsGrid.Location = New System.Drawing.Point(8, 50)
+        Me.SelectedAccountsGrid.Location = New System.Drawing.Point(8, 81)
         Me.SelectedAccountsGrid.Name = "grdSelectedAccounts"
         Me.SelectedAccountsGrid.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect
-        Me.SelectedAccountsGrid.Size = New System.Drawing.Size(563, 263)
+        Me.SelectedAccountsGrid.Size = New System.Drawing.Size(563, 232)
         Me.SelectedAccountsGrid.TabIndex = 176
         '
         'ExampleAccountsLabel
@@ -309,6 +309,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        MyBase.CancelButton = Me.CancelButton
         Me.ClientSize = New System.Drawing.Size(587, 355)
         Me.Controls.Add(Me.ExampleAccountsLabel)
         Me.Controls.Add(Me.SelectedAccountsGrid)
