@@ -392,6 +392,7 @@ Public Class frmAccountSelection
                 ' tree. Only checked nodes in the chosen tree are read.
                 Me.CollectSelectedUsers(IIf(objfrmAccLoadDlg.FileServerTabs.SelectedIndex = 0, objfrmAccLoadDlg.tvwUserListServers, objfrmAccLoadDlg.ScanProfilesTree), False, False)
             End If
+            objfrmAccLoadDlg.Dispose()
             objfrmAccLoadDlg = Nothing
         Catch ex As Exception
             Call mGlob.WriteToLog(Err.Number, Err.Description, ClassName, "cmdBrowse_Click")
