@@ -378,6 +378,7 @@ Partial Class frmAccountSelectionforReplace
         Me.Controls.Add(Me.ProfileInfoButton)
         Me.Controls.Add(Me.ReplaceButton)
         Me.Controls.Add(Me.CancelButton)
+        MyBase.CancelButton = Me.CancelButton
         Me.Controls.Add(Me.AccountNameTextBox)
         Me.Controls.Add(Me.TopDividerBox)
         Me.Controls.Add(Me.DescriptionPanel)
