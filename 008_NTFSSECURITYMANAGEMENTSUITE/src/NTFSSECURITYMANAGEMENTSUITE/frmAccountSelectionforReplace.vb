@@ -509,7 +509,7 @@ Public Class frmAccountSelectionforReplace
         If blnIsValidAccount Then
             If Not NtfsSecurityReports.ReportHelpers.ListItemPresentBR(SelectedAccountsGrid, strAccountName) Then
                 With Me.SelectedAccountsGrid
-                    .Rows.Add(LCase(strAccountName))
+                    .Rows.Add(LCase(strAccountName), String.Empty, "Remove")
                 End With
                 AccountNameTextBox.Text = String.Empty
             Else
@@ -620,7 +620,7 @@ Public Class frmAccountSelectionforReplace
 
     Private Sub AddSelectedRsToListView(ByRef objListView As DataGridView, ByVal strname As String, ByVal straccType As String, ByVal SharePath As String)
         Try
-            objListView.Rows.Add(strname, straccType)
+            objListView.Rows.Add(strname, straccType, "Remove")
             objListView.ClearSelection()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, cMODULENAME, "AddSelectedRsToListView")
@@ -654,9 +654,9 @@ Public Class frmAccountSelectionforReplace
             shareName = strNodeTag.Replace("*$^&@", "").Trim()
 
             If (Not blnIsCancelled) AndAlso (Not String.IsNullOrEmpty(strNodeTag) AndAlso strNodeTag.StartsWith("*$^&@")) Then
-                ' The server name is read from the grandparent node, so account nodes reached here
-                ' are expected to sit at least two levels below a root.
-                Call AddCollectedUsersToListview(PresentNode.Text, shareName, PresentNode.Parent.Parent.Text)
+                ' The server name is read from the grandparent node when the node has one, and is
+                ' left empty otherwise.
+                Call AddCollectedUsersToListview(PresentNode.Text, shareName, If(PresentNode.Parent Is Nothing OrElse PresentNode.Parent.Parent Is Nothing, String.Empty, PresentNode.Parent.Parent.Text))
             ElseIf Not blnIsCancelled AndAlso Not String.IsNullOrEmpty(strNodeTag) AndAlso PresentNode.Tag = "UserList" Then
                 NtfsSecurityReports.ReportHelpers.GetSavedUserAccounts(PresentNode.Text, dctAccountInfo)
                 AddAccountsFromProfile(SelectedAccountsGrid, dctAccountInfo)
@@ -672,7 +672,7 @@ Public Class frmAccountSelectionforReplace
                             shareName = strServerName.Replace("*$^&@", "").Trim()
                             If (Not blnIsCancelled) AndAlso (Not String.IsNullOrEmpty(strServerName) AndAlso strServerName.StartsWith("*$^&@")) Then
 
-                                Call AddCollectedUsersToListview(ChildNode.Text, shareName, ChildNode.Parent.Parent.Text)
+                                Call AddCollectedUsersToListview(ChildNode.Text, shareName, If(ChildNode.Parent.Parent Is Nothing, String.Empty, ChildNode.Parent.Parent.Text))
 
                             End If
                         End If
@@ -724,6 +724,7 @@ Public Class frmAccountSelectionforReplace
             ApplyonNlevel = False
             ApplyUptoNlevel = False
             ApplyafterNlevel = False
+            ApplyLeafNodes = False
             ReplaceSuffix = String.Empty
         End If
         ' Fresh lists are assigned instead of clearing the old ones, so a list object the caller
@@ -787,7 +788,7 @@ Public Class frmAccountSelectionforReplace
                     dctUserAccounts.TryGetValue(strItemName, listSavedUserInfo)
                     If Not NtfsSecurityReports.ReportHelpers.ListItemPresentBR(objListView, strItemName) Then
                         With objListView
-                            .Rows.Add(strItemName, listSavedUserInfo(0).ToString)
+                            .Rows.Add(strItemName, listSavedUserInfo(0).ToString, "Remove")
                         End With
                     End If
                 Next
