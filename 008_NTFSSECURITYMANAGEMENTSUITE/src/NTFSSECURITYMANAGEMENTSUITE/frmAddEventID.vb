@@ -386,6 +386,7 @@ Public Class frmAddEventID
             ' This also happens when _EventIDInformation is Nothing, so Add mode needs a non-null
             ' objEventID from the constructor.
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, ex.Message, ModuleName, "FillEventInfo")
+            MessageBox.Show(ex.Message, mGlob.PRODUCT_NAME, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
 
     End Function
@@ -632,19 +633,19 @@ Public Class frmAddEventID
 
                                 For Each strNum As String In strArrNumber
 
-                                    If IsNumeric(strNum) Then
-                                        SetErrorProvider(Control, String.Empty)
-                                        Return True
-                                    Else
+                                    If Not IsNumeric(strNum) Then
                                         'Should contain Numbers.
                                         If ShowMessageBox Then
                                             SetErrorProvider(Control, "Enter a valid number.")
                                         End If
+                                        Return False
                                     End If
 
 
 
                                 Next
+                                SetErrorProvider(Control, String.Empty)
+                                Return True
                             Else
                                 If IsNumeric(Control.Text) Then
                                     SetErrorProvider(Control, String.Empty)
@@ -926,14 +927,15 @@ Public Class frmAddEventID
         Dim objFileShare As New frmBrowseShare(strDomain, strServer, strCSVPath, strListenerPath, MasterNodeList)
         ' Only the entries in MasterNodeList after ShowDialog returns are used.
         objFileShare.ShowDialog()
+        objFileShare.Dispose()
 
         'Check to avoid Overriding the Item present in the List
         If Not MasterNodeList Is Nothing Then
             If MasterNodeList.Count > 0 Then
 
                 ' The host entry excludes all others, so a list that already holds the host is
-                ' replaced by any new selection. This Contains test is exact and case-sensitive.
-                If ShareListBox.Items.Contains("\\" & strServer) Then
+                ' replaced by any new selection. This host test ignores case.
+                If ShareListBox.Items.Cast(Of String)().Any(Function(item) String.Equals(item, "\\" & strServer, StringComparison.InvariantCultureIgnoreCase)) Then
                     ShareListBox.Items.Clear()
                     _strShareList = ""
                 End If
