@@ -121,7 +121,7 @@ Partial Public Class frmApplyCAP
 
                     If MainTabs.SelectedTab.Text = "1" Then
 
-                        If FolderGrid.Rows.Count = 0 Then
+                        If FolderGrid.Rows.Count <= 1 Then
                             ReportHelpers.IsInputAlreadyGiven = True
                         End If
 
@@ -437,14 +437,14 @@ L_All_Set:
                                 End If
 
                                 ' Existence is tested on the trimmed path. The row then stores the
-                                ' profile's original SharePath and its saved DomainName rather
+                                ' trimmed path and the profile's saved DomainName rather
                                 ' than the domain just looked up.
                                 If Directory.Exists(strSharePath) = False And File.Exists(strSharePath) = False Then
                                     MsgBox("Unable to access """ + strSharePath + """", MsgBoxStyle.Exclamation, GStr_MsgCap)
                                     Continue For
                                 Else
                                     'Shared path with domain name
-                                    AddShareRow(objListView, objShare.SharePath, _pendingFolders, objShare.DomainName, blnIsMaxLimitReached)
+                                    AddShareRow(objListView, strSharePath, _pendingFolders, objShare.DomainName, blnIsMaxLimitReached)
                                     ' Stops loading further shares once the evaluation limit has
                                     ' refused one.
                                     If blnIsMaxLimitReached = True Then
