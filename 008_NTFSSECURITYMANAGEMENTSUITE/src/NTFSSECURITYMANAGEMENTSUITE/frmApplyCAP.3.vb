@@ -103,8 +103,8 @@ Partial Public Class frmApplyCAP
             End If
         End If
 
-        ' Remove is enabled only while the grid has at least one row.
-        RemoveButton.Enabled = FolderGrid.Rows.Count > 0
+        ' Remove is enabled only while the grid has at least one row besides the new-entry row.
+        RemoveButton.Enabled = FolderGrid.Rows.Count > 1
     End Sub
     '*******************************************************************
     ';ProcesSpecicUserShareInput
