@@ -475,7 +475,7 @@ errHand_Render:
                         ' must begin the part.
                         strpermission = Trim(strGate(1).Substring(12))
                     End If
-                    If strGate(2).Contains("Trustee:") Then
+                    If strGate.Length > 2 AndAlso strGate(2).Contains("Trustee:") Then
                         strTrustee = Trim(strGate(2).Substring(8))
                     End If
                     Dim itm As ListViewItem = CapList.Items.Add(strRight)
