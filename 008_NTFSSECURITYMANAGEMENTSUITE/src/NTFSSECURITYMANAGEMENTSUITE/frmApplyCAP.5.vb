@@ -37,9 +37,8 @@ Partial Public Class frmApplyCAP
                                    IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Permission Manager"),
                                        StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"))
 
-            ' If no policy is selected, SelectedItem.ToString throws. The catch logs it, and the
-            ' folder rows written above are not rolled back.
-            Call SavePolicies(CapCombo, ReportHelpers.REPORT_ID, strSearchName, CapCombo.SelectedItem.ToString(),
+            ' If no policy is selected, an empty selected policy name is saved.
+            Call SavePolicies(CapCombo, ReportHelpers.REPORT_ID, strSearchName, Convert.ToString(CapCombo.SelectedItem),
                               IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Permission Manager"),
                                   StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"))
 
