@@ -305,13 +305,14 @@ Partial Public Class frmBRWizard
         ' the index cannot go past 32767.
         For nReportNo = 0 To UBound(strText)
 
-            ' Each title is "ID;Name", e.g. "Report101;Open shares" splits into "Report101" and
-            ' "Open shares". A title with no ";" gives Mid a length of -1, which raises an error.
+            ' Each title is "Title;ReportID", e.g. "List of Shares;Report16": strReportID takes the
+            ' title and strName the report ID. A title with no ";" gives Mid a length of -1, which
+            ' raises an error.
             strReportID = vb.Mid(strText(nReportNo), 1, InStr(strText(nReportNo), ";") - 1)
             strName = Mid(strText(nReportNo), InStr(strText(nReportNo), ";") + 1)
 
-            ' The node key is the report name and the shown text is the report ID; the description
-            ' lookup also uses the name.
+            ' The node key is the report ID and the shown text is the title; the description lookup
+            ' also uses the ID.
             ReportNode = ReportTreeNode.Nodes.Add(strName, strReportID, "Report", "Report")
 
             ReportNode.Tag = objBRReports.GetReportDescription(strName)
