@@ -48,7 +48,7 @@ Partial Public Class frmBRWizard
                 ' criteria tree.
                 NoOfFields = Replace(ReportID, "Report", "")
 
-                If NoOfFields < 100 Then
+                If NoOfFields <= 100 Then
                     nd = tvwCriteria2
                 Else
                     nd = tvwAccounts
@@ -57,7 +57,7 @@ Partial Public Class frmBRWizard
                 For grp = 0 To nd.Nodes.Count - 1
                     If nd.Nodes(grp).Checked Then
                         rs.AddNew()
-                        If NoOfFields < 100 Then
+                        If NoOfFields <= 100 Then
                             rs("Detail") = nd.Nodes(grp).Text
                         Else
                             If nd.Nodes(grp).Tag = "" Then
