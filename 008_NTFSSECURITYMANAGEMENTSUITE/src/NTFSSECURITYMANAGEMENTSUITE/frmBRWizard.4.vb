@@ -447,7 +447,7 @@ Partial Public Class frmBRWizard
         ' does not also process it.
         If keyAscii = Keys.Enter Or keyAscii = Keys.Space Then ' Enter and space
             keyAscii = 0
-            _isDirty = False
+            _isStatusUpdating = False
             ToggleNodeCheck(tvwDomServers, New TreeNodeMouseClickEventArgs(tvwDomServers.SelectedNode, MouseButtons.None, 0, 0, 0))
         End If
         e.KeyChar = Chr(keyAscii)

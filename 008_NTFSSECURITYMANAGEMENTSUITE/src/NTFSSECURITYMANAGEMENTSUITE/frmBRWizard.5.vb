@@ -25,9 +25,9 @@ Partial Public Class frmBRWizard
         Dim tnChk As System.Windows.Forms.CheckState
         Dim tnChkfromsub As Short
         tn = eventArgs.Node
-        ' A set _isDirty swallows exactly one click and is then cleared.
-        If _isDirty Then
-            _isDirty = False
+        ' A set _isStatusUpdating swallows exactly one click and is then cleared.
+        If _isStatusUpdating Then
+            _isStatusUpdating = False
             Exit Sub
         End If
 
@@ -215,7 +215,7 @@ ResetFields:
             ' TabIndex 0 restores the remembered type; an empty or -1 tag leaves the first two
             ' types unchecked. The other option always selects optAcctType1.
             If intIndex = 0 Then
-                If optDom0.Tag = "" Or optDom0.Tag = "-1" Then
+                If CStr(optDom0.Tag) = "" Or CStr(optDom0.Tag) = "-1" Then
                     optAcctType0.Checked = False
                     optAcctType1.Checked = False
                 Else
