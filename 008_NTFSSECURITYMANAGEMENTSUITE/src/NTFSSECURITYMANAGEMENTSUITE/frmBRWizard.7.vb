@@ -47,7 +47,7 @@ Partial Public Class frmBRWizard
 
         Dim WindowHandle As IntPtr = Me.Handle
         ' Redraw of the form is frozen while the lists are built. It is released by passing 0 just
-        ' before each Close.
+        ' before each Close, and also when the dialog stays open.
         ReportHelpers.LockWindowUpdate(WindowHandle.ToInt32)
 
         If (optDomServers2.Checked = True) Then
@@ -221,7 +221,9 @@ Partial Public Class frmBRWizard
                         If (RootNode_Dclaration.Checked = True) Then
                             _checkedChildCount = _checkedChildCount + 1
                             ReDim Preserve Temp_Scan(_checkedChildCount)
+                            ReDim Preserve ServerInfo(_checkedChildCount)
                             Temp_Scan(_checkedChildCount - 1) = "\\" & RootNode_Dclaration.Text
+                            ServerInfo(_checkedChildCount - 1) = "\\" & RootNode_Dclaration.Text
                             CG_2 = CG_2 + 1
                         End If
                         RootNode_Dclaration = RootNode_Dclaration.NextNode()
@@ -253,6 +255,18 @@ Partial Public Class frmBRWizard
 
                 SNo = Replace(_reportSelection.ReportKey, "Report", "")
                 Call SaveReportSelections(_reportSelection.ReportKey, (SNo < 300), Temp2)
+            ElseIf ADConnectionManager.EnumerationMode = 0 Then
+
+                ReportHelpers.DeleteTableRows("tblReportConfig", StartupModule.GObj_DataHandler.DbName("Reports"), "[TaskName] is null")
+
+                SNo = Replace(_reportSelection.ReportKey, "Report", "")
+                If _checkedGroupCount > 0 Then
+                    Call SaveReportSelections(_reportSelection.ReportKey, (SNo < 300), Temp2)
+                End If
+
+                If _checkedChildCount > 0 Then
+                    Call SaveReportSelections(_reportSelection.ReportKey, (SNo < 300), Temp_Scan)
+                End If
             End If
 
 
@@ -270,7 +284,7 @@ Partial Public Class frmBRWizard
                     If ADConnectionManager.EnumerationMode = 0 Then
                         _checkedGroupCount = _checkedGroupCount + 1
                         ReDim Preserve Temp2(_checkedGroupCount)
-                        Temp2(_checkedGroupCount) = RootNode_Master.Text
+                        Temp2(_checkedGroupCount - 1) = RootNode_Master.Text
 
                     ElseIf ADConnectionManager.EnumerationMode = 1 Then
 
@@ -283,7 +297,7 @@ Partial Public Class frmBRWizard
 
                             _checkedChildCount = _checkedChildCount + 1
                             ReDim Preserve Temp_Scan(_checkedChildCount)
-                            Temp_Scan(_checkedChildCount) = "\\" & machineName
+                            Temp_Scan(_checkedChildCount - 1) = "\\" & machineName
                         Next
                     End If
                 Else
@@ -292,14 +306,14 @@ Partial Public Class frmBRWizard
 
                         _checkedGroupCount = _checkedGroupCount + 1
                         ReDim Preserve Temp2(_checkedGroupCount)
-                        Temp2(_checkedGroupCount) = RootNode_Master.Text
+                        Temp2(_checkedGroupCount - 1) = RootNode_Master.Text
 
                     ElseIf ADConnectionManager.EnumerationMode = 1 Then
 
                         If _reportSelection.ReportKey = "Report1" Then
                             _checkedGroupCount = _checkedGroupCount + 1
                             ReDim Preserve Temp2(_checkedGroupCount)
-                            Temp2(_checkedGroupCount) = RootNode_Master.Text
+                            Temp2(_checkedGroupCount - 1) = RootNode_Master.Text
 
                         Else
 
@@ -469,6 +483,8 @@ Partial Public Class frmBRWizard
 
 
                 Me.Close()
+            Else
+                ReportHelpers.LockWindowUpdate(0)
             End If
 
         Else
