@@ -152,7 +152,7 @@ Partial Public Class frmBRWizard
     ''' <summary>
     ''' Here "checked1" in ImageKey marks a selection, not the Checked property. Keys are bare node
     ''' text, unlike the "\\" prefixed keys built above. Exceptions here and in the recursive helper
-    ''' end up in the empty Catch, so a failure just stops the collection without any log entry.
+    ''' end up in the Catch, so a failure is logged and stops the collection.
     ''' </summary>
     Private Sub CollectCheckedServers(ByVal tvwTreeview As TreeView, ByRef valSelectedItems As Dictionary(Of String, String))
         Dim progressitem As Object, root As String
@@ -163,7 +163,7 @@ Partial Public Class frmBRWizard
                 root = CType(progressitem.Tag, String)
                 If progressitem.ImageKey = "checked1" Then
                     If Not valSelectedItems.ContainsKey(progressitem.Text) Then
-                        valSelectedItems.Add(progressitem.Text, progressitem.Parent.Parent.Text)
+                        valSelectedItems.Add(progressitem.Text, GetGrandparentText(progressitem))
                     End If
                     ItemsExist = True
                 End If
@@ -172,9 +172,15 @@ Partial Public Class frmBRWizard
             Next
             Exit Sub
         Catch ex As Exception
+            mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmBRWizard", "CollectCheckedServers")
         End Try
 
     End Sub
+
+    Private Function GetGrandparentText(ByVal node As TreeNode) As String
+        If node.Parent Is Nothing OrElse node.Parent.Parent Is Nothing Then Return String.Empty
+        Return node.Parent.Parent.Text
+    End Function
 
     ''' <summary>
     ''' This has no Try of its own, so any exception goes back to CollectCheckedServers.
@@ -186,7 +192,7 @@ Partial Public Class frmBRWizard
         rootprogressnode = CType(CurrentNode.Tag, String)
         If CurrentNode.ImageKey = "checked1" Then
             If Not valSelectedItems.ContainsKey(CurrentNode.Text) Then
-                valSelectedItems.Add(CurrentNode.Text, CurrentNode.Parent.Parent.Text)
+                valSelectedItems.Add(CurrentNode.Text, GetGrandparentText(CurrentNode))
             End If
             ItemsExist = True
         End If
@@ -236,13 +242,13 @@ Partial Public Class frmBRWizard
                         If Not NtfsSecurityReports.ReportHelpers.ListItemPresentBR(Me.ReportGrid, iParentNode.Text) Then
                             Dim adrow As Integer = Me.ReportGrid.Rows.Add
                             Me.ReportGrid.Rows.Item(adrow).Cells.Item(0).Value = iParentNode.Text
-                            Me.ReportGrid.Rows.Item(adrow).Tag = iParentNode.Parent.Parent.Text
+                            Me.ReportGrid.Rows.Item(adrow).Tag = GetGrandparentText(iParentNode)
                         End If
                     Else
                         If Not NtfsSecurityReports.ReportHelpers.ListItemPresentBR(Me.ReportGrid, iParentNode.Text) Then
                             Dim adrow As Integer = Me.ReportGrid.Rows.Add
                             Me.ReportGrid.Rows.Item(adrow).Cells.Item(0).Value = iParentNode.Text
-                            Me.ReportGrid.Rows.Item(adrow).Tag = iParentNode.Parent.text
+                            Me.ReportGrid.Rows.Item(adrow).Tag = If(iParentNode.Parent Is Nothing, String.Empty, iParentNode.Parent.Text)
                         End If
                     End If
                 End If
@@ -422,6 +428,7 @@ Partial Public Class frmBRWizard
                     End If
                 End If
             End If
+            iForm.Dispose()
         Else
             If e.ColumnIndex = 1 Then
                 ' Row 0 is the placeholder and can never be removed. A click in column 1 of any
