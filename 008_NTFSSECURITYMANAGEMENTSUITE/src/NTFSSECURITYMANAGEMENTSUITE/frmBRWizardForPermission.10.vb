@@ -299,6 +299,7 @@ Partial Public Class frmBRWizardForPermission
         intReturn = frmFilterWindow.ShowDialog()
         ' On Cancel the previous FilterConditions are kept. Otherwise the text is wrapped so it
         ' can be appended to an existing condition. For example, "x = 1" becomes "AND (x = 1)".
+        ' The dialog's OK refuses an empty selection, so the text is never empty here.
         If intReturn <> DialogResult.Cancel Then
             FilterConditions = "AND (" & frmFilterWindow.FilterString.Trim + ")"
         End If
@@ -331,6 +332,7 @@ Partial Public Class frmBRWizardForPermission
         ' Taken back whatever the dialog returned.
         CustomFields = frmfields.CustomFields
 
+        frmfields.Dispose()
         frmfields = Nothing
     End Sub
 
