@@ -182,6 +182,7 @@ Partial Friend Class frmManagerExport
 
         ' State is 1 when open and 0 when closed, so 1 And 1 is nonzero only when both connections
         ' opened.
+        Try
         If DbConn.State And DbPermissionConn.State Then
 
             ' 0 and 1 are adOpenForwardOnly and adLockReadOnly: a single read pass over the rows.
@@ -199,12 +200,20 @@ Partial Friend Class frmManagerExport
             End If
             DbConn.Close()
         End If
+        Finally
+            If oRecordset.State Then
+                oRecordset.Close()
+            End If
+            If DbConn.State Then
+                DbConn.Close()
+            End If
 
         ' The permission connection is closed separately because it can be open even when the
         ' settings connection failed.
         If DbPermissionConn.State Then
             DbPermissionConn.Close()
         End If
+        End Try
 
         DbConn = Nothing
         oRecordset = Nothing
@@ -235,6 +244,7 @@ Partial Friend Class frmManagerExport
         End If
 
 
+        Try
         If DbConn.State And DbPermissionConn.State Then
 
             ' This is empty for Access and the SQL prefix plus "Info" for SQL Server, matching
@@ -251,10 +261,18 @@ Partial Friend Class frmManagerExport
             End If
             DbConn.Close()
         End If
+        Finally
+            If oRecordset.State Then
+                oRecordset.Close()
+            End If
+            If DbConn.State Then
+                DbConn.Close()
+            End If
 
         If DbPermissionConn.State Then
             DbPermissionConn.Close()
         End If
+        End Try
 
         DbConn = Nothing
         oRecordset = Nothing
