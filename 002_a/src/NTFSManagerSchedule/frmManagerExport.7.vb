@@ -40,6 +40,7 @@ Partial Friend Class frmManagerExport
         End If
         ' ADO State is a bit mask where open is 1, so the bitwise And gives 1 only when both
         ' connections are open. If either is closed the result is 0 and the copy is skipped.
+        Try
         If Adoconn.State And Adoconnauditinfo.State Then
 
             ' Cursor type 0 and lock type 1 are the ADO forward-only and read-only settings, which
@@ -59,9 +60,13 @@ Partial Friend Class frmManagerExport
             End If
             Adoconn.Close()
         End If
+        Finally
+            If AdoRs.State Then AdoRs.Close()
+            If Adoconn.State Then Adoconn.Close()
         ' This sits outside the If so the target connection is also closed when the copy was
         ' skipped.
         If Adoconnauditinfo.State Then Adoconnauditinfo.Close()
+        End Try
         Adoconn = Nothing
         AdoRs = Nothing
         Adoconnauditinfo = Nothing
@@ -90,6 +95,7 @@ Partial Friend Class frmManagerExport
             OpenDBConnectionEx(Adoconnauditinfo, objExport.SingleSQLDbName("Permission Manager"))
             strSettingsTableName = NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "Info"
         End If
+        Try
         If Adoconn.State And Adoconnauditinfo.State Then
 
             AdoRs.Open("Select * from [" & strSettingsTableName & "tblManagerAceTypes]" & " where TaskName = " & Quotes(strTaskName), Adoconn, 0, 1)
@@ -103,8 +109,12 @@ Partial Friend Class frmManagerExport
             End If
             Adoconn.Close()
         End If
+        Finally
+            If AdoRs.State Then AdoRs.Close()
+            If Adoconn.State Then Adoconn.Close()
 
         If Adoconnauditinfo.State Then Adoconnauditinfo.Close()
+        End Try
         Adoconn = Nothing
         AdoRs = Nothing
         Adoconnauditinfo = Nothing
@@ -132,6 +142,7 @@ Partial Friend Class frmManagerExport
             OpenDBConnectionEx(Adoconnauditinfo, objExport.SingleSQLDbName("Permission Manager"))
             strSettingsTableName = NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "Info"
         End If
+        Try
         If Adoconn.State And Adoconnauditinfo.State Then
 
             AdoRs.Open("Select * from [" & strSettingsTableName & "tblManagerApplyontoOption]" & " where TaskName = " & Quotes(strTaskName), Adoconn, 0, 1)
@@ -145,8 +156,12 @@ Partial Friend Class frmManagerExport
             End If
             Adoconn.Close()
         End If
+        Finally
+            If AdoRs.State Then AdoRs.Close()
+            If Adoconn.State Then Adoconn.Close()
 
         If Adoconnauditinfo.State Then Adoconnauditinfo.Close()
+        End Try
         Adoconn = Nothing
         AdoRs = Nothing
         Adoconnauditinfo = Nothing
