@@ -33,6 +33,7 @@ Partial Friend Class frmManagerExport
         End If
         ' Rows are copied only when both connections report open. State is a number here, so And
         ' works on its bits.
+        Try
         If lcon_bl.State And lcon_bl_bm.State Then
             ' Cursor type 0 and lock type 1 mean forward-only and read-only. One pass over the
             ' rows is all the copy needs.
@@ -48,9 +49,13 @@ Partial Friend Class frmManagerExport
             End If
             lcon_bl.Close()
         End If
+        Finally
+            If lrst.State Then lrst.Close()
+            If lcon_bl.State Then lcon_bl.Close()
         ' The working connection is closed on its own because it can be open even when the source
         ' failed to open.
         If lcon_bl_bm.State Then lcon_bl_bm.Close()
+        End Try
         lcon_bl = Nothing
         lrst = Nothing
         lcon_bl_bm = Nothing
@@ -77,6 +82,7 @@ Partial Friend Class frmManagerExport
             mGlob.OpenDBConnectionEx(lcon_bl_bm, objExport.SingleSQLDbName("Permission Manager"))
             ltablename = ADConnectionManager.GetSQLTablesName + "Info"
         End If
+        Try
         If lcon_bl.State And lcon_bl_bm.State Then
             lrst.Open("Select * from [" & ltablename & "tblManagerReplaceApplyontoOption] where TaskName = " & mGlob.Quotes(strTaskName), lcon_bl, 0, 1)
             If lrst.State Then
@@ -88,7 +94,11 @@ Partial Friend Class frmManagerExport
             End If
             lcon_bl.Close()
         End If
+        Finally
+            If lrst.State Then lrst.Close()
+            If lcon_bl.State Then lcon_bl.Close()
         If lcon_bl_bm.State Then lcon_bl_bm.Close()
+        End Try
         lcon_bl = Nothing
         lrst = Nothing
         lcon_bl_bm = Nothing
@@ -116,6 +126,7 @@ Partial Friend Class frmManagerExport
             mGlob.OpenDBConnectionEx(lcon_bl_bm, objExport.SingleSQLDbName("Permission Manager"))
             ltablename = ADConnectionManager.GetSQLTablesName + "Info"
         End If
+        Try
         If lcon_bl.State And lcon_bl_bm.State Then
             lrst.Open("Select * from [" & ltablename & "tblManagerReplaceSelectedEntries] where TaskName = " & mGlob.Quotes(strTaskName), lcon_bl, 0, 1)
             If lrst.State Then
@@ -127,7 +138,11 @@ Partial Friend Class frmManagerExport
             End If
             lcon_bl.Close()
         End If
+        Finally
+            If lrst.State Then lrst.Close()
+            If lcon_bl.State Then lcon_bl.Close()
         If lcon_bl_bm.State Then lcon_bl_bm.Close()
+        End Try
         lcon_bl = Nothing
         lrst = Nothing
         lcon_bl_bm = Nothing
