@@ -61,8 +61,9 @@ Partial Class frmManagerExport
             ' records the real failure.
             WriteToLogFile(ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), Err.Number, Err.Description, "Schedule", "PrepareAceTypeforRevoke", Nothing)
         Finally
-            ' The Finally block only releases the references; Close runs on the success path
-            ' above.
+            ' What is still open after a failure is closed here, then the references are released.
+            If objRs IsNot Nothing AndAlso objRs.State Then objRs.Close()
+            If objConn IsNot Nothing AndAlso objConn.State Then objConn.Close()
             objRs = Nothing
             objConn = Nothing
         End Try
@@ -115,6 +116,8 @@ Partial Class frmManagerExport
         Catch ex As Exception
             WriteToLogFile(ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), Err.Number, Err.Description, "Schedule", "PrepareOrphanedSIDsforRevoke", Nothing)
         Finally
+            If objRs IsNot Nothing AndAlso objRs.State Then objRs.Close()
+            If objConn IsNot Nothing AndAlso objConn.State Then objConn.Close()
             objRs = Nothing
             objConn = Nothing
         End Try
@@ -167,6 +170,8 @@ Partial Class frmManagerExport
         Catch ex As Exception
             WriteToLogFile(ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), Err.Number, Err.Description, "Schedule", "PrepareFolderSearchforRevoke", Nothing)
         Finally
+            If objRs IsNot Nothing AndAlso objRs.State Then objRs.Close()
+            If objConn IsNot Nothing AndAlso objConn.State Then objConn.Close()
             objRs = Nothing
             objConn = Nothing
         End Try
@@ -227,6 +232,8 @@ Partial Class frmManagerExport
         Catch ex As Exception
             WriteToLogFile(ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), Err.Number, Err.Description, "Schedule", "PrepareFolderLevelsforRevoke", Nothing)
         Finally
+            If objRs IsNot Nothing AndAlso objRs.State Then objRs.Close()
+            If objConn IsNot Nothing AndAlso objConn.State Then objConn.Close()
             objRs = Nothing
             objConn = Nothing
         End Try
@@ -275,6 +282,8 @@ Partial Class frmManagerExport
         Catch ex As Exception
             WriteToLogFile(ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), Err.Number, Err.Description, "Schedule", "PrepareSharedFolders", Nothing)
         Finally
+            If objRs IsNot Nothing AndAlso objRs.State Then objRs.Close()
+            If objConn IsNot Nothing AndAlso objConn.State Then objConn.Close()
             objRs = Nothing
             objConn = Nothing
         End Try
