@@ -194,6 +194,8 @@ Partial Friend Class frmManagerExport
             ' aceTypeName keeps whatever was set before the failure.
             i.WriteToLogFile(i.ReportExportFolderPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), Err.Number, Err.Description, "Schedule", "PrepareAceTypeforReplace", Nothing)
         Finally
+            If lrst IsNot Nothing AndAlso lrst.State Then lrst.Close()
+            If lcon_bl IsNot Nothing AndAlso lcon_bl.State Then lcon_bl.Close()
             lrst = Nothing
             lcon_bl = Nothing
         End Try
