@@ -133,6 +133,7 @@ Partial Friend Class ReportExportForm
                             'Goto next record
                             rs.MoveNext()
                         End While
+                        DropTaskSQLTables_test = True
                     End If
                     CloseRecordsetEx(rs)
                 End If
@@ -141,6 +142,8 @@ Partial Friend Class ReportExportForm
             End If
         Catch ex As Exception
             WriteToLogFile(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), Err.Number, Err.Description, "Schedule", "DropSQLTables", "")
+            CloseRecordsetEx(rs)
+            CloseDBConnectionEx(Conn)
         End Try
     End Function
 
@@ -164,6 +167,7 @@ Partial Friend Class ReportExportForm
                             'Goto next record
                             rs.MoveNext()
                         End While
+                        DropTaskSQLTablesNew = True
                     End If
                     CloseRecordsetEx(rs)
                 End If
@@ -171,6 +175,8 @@ Partial Friend Class ReportExportForm
             End If
         Catch ex As Exception
             WriteToLogFile(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), Err.Number, Err.Description, "Schedule", "DropSQLTables", "")
+            CloseRecordsetEx(rs)
+            CloseDBConnectionEx(Conn)
         End Try
     End Function
 
@@ -359,10 +365,11 @@ L1:     mGlob.WriteToLog(Err.Number, Err.Description, "mGlob", "GetFolderPermBui
                     ' are not visited.
                     Exit For
                 End If
-                ' Err still holds the last error from this folder's check or from its subtree, so
-                ' it is written against the current path.
+                ' Err holds the last error from this folder's check or from its subtree, so it is
+                ' written against the current path and then cleared for the next folder.
                 If VB.Err.Number <> 0 Then
                     Sr.WriteLine("Folder Path " & str & " resulted in error :" & VB.Err.Description)
+                    VB.Err.Clear()
                 End If
             Next str
         End If
