@@ -143,7 +143,7 @@ Partial Class ReportExportForm
                     Next col
                 Next row
 
-                rowHeight = .set_RowHeight(0)
+                rowHeight = .get_RowHeight(0)
 
                 For col = 1 To .Cols - 1
                     ' A column is capped at half the grid width, so 4000 in a 6000-wide grid
