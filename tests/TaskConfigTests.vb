@@ -29,6 +29,19 @@ Public Class TaskConfigTests
     End Sub
 
     <Fact>
+    Public Sub SQLServerWithWindowsAuthentication_NeedsNoUserOrPassword()
+        Dim objSettings As New NTFSSATaskConfig.SQLSettings("/FP tasks.xml /D SQL /SRV 127.0.0.1 /SQLAM True")
+        Try
+            Assert.True(objSettings.SetInputsInConfigFile())
+
+            Assert.True(Utilities.IsDataBaseSettingsAvailable())
+            Assert.Equal(CInt(mGlob.AuthenticationMode.WindowsAuthentication), ADConnectionManager.CurrentAuthMode)
+        Finally
+            ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SQLServerWithoutPassword_IsRefused()
         Dim objSettings As New NTFSSATaskConfig.SQLSettings("/D SQL /SRV 127.0.0.1 /U sa")
         Assert.False(objSettings.SetInputsInConfigFile())
