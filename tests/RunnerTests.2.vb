@@ -69,6 +69,22 @@ Partial Public Class RunnerTests
         Assert.DoesNotContain("earlier-run", strReport)
     End Sub
 
+    <Fact>
+    Public Sub ManagerScheduler_CsvReportRowsHaveTheHeadersFields()
+        Dim strFolder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "runner-" & Guid.NewGuid().ToString("N"))).FullName
+        Dim dtReport As New System.Data.DataTable("ViewReport")
+        dtReport.Columns.Add("TaskName")
+        dtReport.Columns.Add("Account Name")
+        dtReport.Rows.Add("<Revoke permissions>", "CORP\hr-staff")
+        Dim tForm As Type = GetType(NTFSManagerSchedule.FennodexProgressControl).Assembly.GetType("NTFSManagerSchedule.frmManagerExport")
+        Using frmExport As Form = CType(Activator.CreateInstance(tForm, True), Form)
+            Assert.True(CBool(tForm.GetMethod("ExportasCSVUsingdatatable").Invoke(frmExport, New Object() {"Revoke HR", strFolder, dtReport})))
+        End Using
+
+        Dim strLines() As String = File.ReadAllLines(Path.Combine(strFolder, "Revoke HR.CSV"))
+        Assert.Equal({"""TaskName"",""Account Name""", """<Revoke permissions>"",""CORP\hr-staff"""}, strLines.Skip(strLines.Length - 2))
+    End Sub
+
     ''' <summary>
     ''' The main program's start on the data folder (its task databases and My.Forms), the Revoke
     ''' wizard's steps up to Run later, then Run later as task "Revoke HR" (run as CORP\admin, under a
