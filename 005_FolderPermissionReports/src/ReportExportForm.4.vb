@@ -165,7 +165,7 @@ Partial Friend Class ReportExportForm
                 Else
                     OpenRecordsetEx_WithLocation(_connection, criteriaRst, "Select Criteria2 from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "InfotblCriteria2] where TaskName =" & Quotes(_taskName) & " and ReportID = " & Quotes(_reportSource("Report Name").value), CursorLocationEnum.adUseClient)
                 End If
-                Do While Not criteriaRst.EOF
+                Do While Not RecordsetAtEnd(criteriaRst)
                     criteriaList = New Object(0) {}
                     ' Criteria2 holds a two-character prefix, a name, then a backslash and the
                     ' rest. For "S1SRV01\Data" the prefix is "S1", criteriaValue is "S1Data" and
