@@ -119,6 +119,32 @@ Partial Public Class RunnerTests
     End Sub
 
     <Fact>
+    Public Sub ReportScheduler_ExportsEveryReportOfAFolderTask()
+        Dim strHome As String = Nothing
+        Dim strData As String = NewDataFolder(strHome)
+        Dim strExport As String = Path.Combine(strHome, "Export")
+        Dim strFolder As String = Directory.CreateDirectory(Path.Combine(strHome, "Shares", "A")).FullName
+        mGlob.CheckandCreateTaskSettings(Path.Combine(strData, "Schedules.XML"), "Folders", "MDB", True)
+        Dim objSchedule As New NTFSAuditorManager.DataHandler
+        objSchedule.GStr_Path = strData & Path.DirectorySeparatorChar
+        objSchedule.CheckDb("Schedule")
+        Execute(objSchedule.DbName("Schedule"), "Insert into [tblScheduleMain] ([TaskName], [TaskType]) values ('Folders', 'Built-in')")
+        For Each strReport As String In {"Report211", "Report213"}
+            Execute(objSchedule.DbName("Schedule"),
+                    "Insert into [tblScheduledReports] ([TaskName], [Report Name], [Export], [Export Path], [Export Format], [Print], [Printer], [Email], [Email Format], [To Address], [From Address], [Mail Subject], [Mail Body], [SMTP Server], [Is Zip]) values ('Folders', '" & strReport & "', 'Y', '" & strExport & "', 'CSV', 'N', '', 'N', '', '', '', '', '', '', 'N')",
+                    "Insert into [tblSharedFoldersList] ([TaskName], [ReportID], [ServerName], [Folder Path], [Folder Level], [Include subFolders]) values ('Folders', '" & strReport & "', 'SRV', '" & strFolder & "', 0, True)",
+                    "Insert into [tblFolderPermReportLevelOptions] ([TaskName], [ReportID], [Hide Identical Permissions], [Include Membership], [Include SID], [CanValidate], [SkipCollection], [CanHighlight], [IncludeErrors], [ExcludeInheritance], [Include Member], [Unknown], [Disabled], [Expired], [Include Files]) values ('Folders', '" & strReport & "', 'N', 'N', 'N', 'N', 'N', 'F', 'True', 'F', 'N', False, False, False, 'N')")
+        Next
+
+        RunScheduler("NTFSAuditorSchedule.exe", "Folders", strHome)
+
+        ' Each report row of the task is collected and exported, the second one too.
+        Dim strRun As String = Directory.GetDirectories(Path.Combine(strExport, "Folders")).Single()
+        Assert.True(File.Exists(Path.Combine(strRun, "List of permissions for folders.csv")))
+        Assert.True(File.Exists(Path.Combine(strRun, "List of all permissions for folders (Inherited & Explicit).csv")))
+    End Sub
+
+    <Fact>
     Public Sub ReportScheduler_CollectsAStoredDomainReportIntoItsErrorRowAndExportsIt()
         Dim strHome As String = Nothing
         Dim strData As String = NewDataFolder(strHome)
