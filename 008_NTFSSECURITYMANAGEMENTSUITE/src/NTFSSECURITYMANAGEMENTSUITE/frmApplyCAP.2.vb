@@ -273,7 +273,7 @@ Partial Public Class frmApplyCAP
                 AddShareRow(FolderGrid, strPath, _pendingFolders, "", blnIsMaxLimitReached)
             End If
         End If
-        RemoveButton.Enabled = FolderGrid.Rows.Count > 0
+        RemoveButton.Enabled = FolderGrid.Rows.Count > 1
         FolderPathTextBox.Text = Nothing
 
 exit_handler:
@@ -309,7 +309,7 @@ err_handler:
             End If
 
 
-            RemoveButton.Enabled = FolderGrid.Rows.Count > 0
+            RemoveButton.Enabled = FolderGrid.Rows.Count > 1
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmApplyCAPWizard", "cmbScanProfile")
