@@ -149,8 +149,8 @@ Archifound:
             Exit Sub
         End If
 
-        ' Remove is enabled only while the grid has rows after the import.
-        RemoveButton.Enabled = (FolderGrid.Rows.Count > 0)
+        ' After the import, Remove is enabled only while rows besides the new-entry row remain.
+        RemoveButton.Enabled = (FolderGrid.Rows.Count > 1)
         Exit Sub
 errHand:
         mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmApplyCAPWizard", "btnImport_Click")
