@@ -163,6 +163,31 @@ Public Class ChangeAuditorJobsTests
         Assert.Contains("SynchronizeService", strLog)
     End Sub
 
+    ''' <summary>
+    ''' The event dialog (Add, e-mail off, as the host dialog opens it) checks every ID of its list:
+    ''' one that is no number keeps it open with the event unchanged; a list of numbers is taken.
+    ''' </summary>
+    <Fact>
+    Public Sub EventSettingsTakeAnEventIdListOnlyWhenEachIdIsANumber()
+        Dim objEvent As New EventInfoForAlerts("", "", "No", "", "", "", 0, "")
+        Using frmEvent As Form = CType(Activator.CreateInstance(GetType(frmAddEventID), BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, New Object() {NtfsSecurityReports.AppConstants.EntryAction.Add, "DOMAIN1", "HOST1", "", "", objEvent}, Nothing), Form)
+            frmEvent.Show()
+            CType(ManagerJobsTests.Field(frmEvent, "ShareListBox"), ListBox).Items.Add("\\HOST1\Docs")
+            Dim txtEventIds As TextBox = ManagerJobsTests.Field(frmEvent, "EventIdTextBox")
+            Dim pressOk As Action = Sub() GetType(frmAddEventID).GetMethod("btnOK_Click", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(frmEvent, New Object() {Nothing, EventArgs.Empty})
+
+            txtEventIds.Text = "4663,abc"
+            pressOk()
+            Assert.Equal(DialogResult.None, frmEvent.DialogResult)
+            Assert.Equal("", objEvent.EventID)
+
+            txtEventIds.Text = "4663,4670"
+            pressOk()
+            Assert.Equal(DialogResult.OK, frmEvent.DialogResult)
+            Assert.Equal("4663,4670", objEvent.EventID)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub RealTimeViewerShowsTheMessageOfTheStartedService()
         ' As in ChangeAuditorTests, the WCF round trip runs in its own application domain (not unloaded).
