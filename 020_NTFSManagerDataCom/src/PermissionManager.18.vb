@@ -93,7 +93,9 @@ Partial Public Class PermissionManager
                 objPermissions = FileSystemRights.Read Or FileSystemRights.Write Or FileSystemRights.AppendData Or FileSystemRights.ReadExtendedAttributes Or FileSystemRights.WriteExtendedAttributes Or FileSystemRights.ExecuteFile Or FileSystemRights.ReadAttributes Or FileSystemRights.WriteAttributes Or FileSystemRights.Delete Or FileSystemRights.ReadPermissions Or FileSystemRights.Synchronize
             ElseIf objright.FileSystemRights = -1610612736 Then
                 objPermissions = FileSystemRights.Read Or FileSystemRights.ReadExtendedAttributes Or FileSystemRights.ExecuteFile Or FileSystemRights.ReadAttributes Or FileSystemRights.ReadPermissions Or FileSystemRights.Synchronize
-            ElseIf objright.FileSystemRights = 270467583 Or objright.FileSystemRights = (-535625281) Then
+            ElseIf objright.FileSystemRights = 270467583 Then
+                objPermissions = FileSystemRights.FullControl
+            ElseIf objright.FileSystemRights = (-535625281) Then
                 objPermissions = FileSystemRights.Modify
             Else
                 ' Any value not listed above is passed through unchanged. The result is also kept
