@@ -586,6 +586,8 @@ Errorhandler:
                         objStatusUpdater.StartProcess(Nothing, "CollectTargetSelectedShares", Nothing)
                     End If
                 End If
+                ' The collection above has finished when StartProcess returns, so the dialog is released.
+                objfrmshareselection.Dispose()
                 objfrmshareselection = Nothing
             End If
         Catch ex As Exception
