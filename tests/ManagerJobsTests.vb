@@ -2,6 +2,8 @@ Option Strict Off
 
 Imports System.IO
 Imports System.Reflection
+Imports System.Security.AccessControl
+Imports System.Security.Principal
 Imports System.Text.RegularExpressions
 Imports System.Windows.Forms
 Imports NTFSSecurityManagementSuiteCommon
@@ -192,6 +194,27 @@ Public Class ManagerJobsTests
         Dim lstShown As List(Of String) = RunTask("CopyPermissions", New Dictionary(Of String, Action(Of Form)))
         Assert.DoesNotContain(lstShown, Function(s) s.StartsWith("FrmCopyPermissionsWizard:"))
         Assert.Contains(lstShown, Function(s) s.Contains("maximum of 10 copy operations"))
+    End Sub
+
+    <Fact>
+    Public Sub Copy_ARuleOfGenericAllWithFullControlIsListedAndCopiedAsFullControl()
+        ' Rules of built-in accounts often carry the generic-all bit beside the full control mask.
+        Dim objRule As New FileSystemAccessRule(New SecurityIdentifier(WellKnownSidType.BuiltinAdministratorsSid, Nothing), CType(270467583, FileSystemRights), AccessControlType.Allow)
+        Using frmWizard As Form = CType(Activator.CreateInstance(mShell.GetType("NTFSSECURITYMANAGEMENTSUITE.FrmCopyPermissionsWizard")), Form)
+            Assert.Equal(FileSystemRights.FullControl, CObj(frmWizard).GetRights(objRule))
+        End Using
+        Assert.Equal(FileSystemRights.FullControl, New NTFSManagerDataCom.PermissionManager().GetRights(objRule))
+    End Sub
+
+    <Fact>
+    Public Sub AccountSelection_TheAccountBoxAndItsButtonsAreInFrontAndEscapeCancels()
+        Using frmSelection As Form = CType(Activator.CreateInstance(mShell.GetType("NTFSSECURITYMANAGEMENTSUITE.frmAccountSelection")), Form)
+            For Each strControl As String In {"AccountNameTextBox", "AdUserAccountsButton", "BrowseButton"}
+                Dim ctlShown As Control = CType(Field(frmSelection, strControl), Control)
+                Assert.Same(ctlShown, frmSelection.GetChildAtPoint(New System.Drawing.Point(ctlShown.Left + ctlShown.Width \ 2, ctlShown.Top + ctlShown.Height \ 2)))
+            Next
+            Assert.Same(Field(frmSelection, "CancelButton"), frmSelection.CancelButton)
+        End Using
     End Sub
 
     ''' <summary>
