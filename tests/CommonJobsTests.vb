@@ -246,6 +246,22 @@ Public Class CommonJobsTests
     End Sub
 
     <Fact>
+    Public Sub Find_MatchesTextWithAPlusSignAndSkipsAnEmptyCell()
+        ' A report grid: a cell holding the text, then an empty cell.
+        Dim objGrid As New DataGridView With {.AllowUserToAddRows = False, .ColumnCount = 1}
+        objGrid.Rows.Add("C++ Runtime")
+        objGrid.Rows.Add()
+        ' The search the progress dialog calls back, with the text as FindDataInReport prepares it.
+        Dim tFind As Type = mShell.GetType("NTFSSECURITYMANAGEMENTSUITE.FindData")
+        Dim objFind As Object = Activator.CreateInstance(tFind)
+        tFind.GetField("mobjGrid", ANY).SetValue(objFind, objGrid)
+        tFind.GetField("msFindWhat", ANY).SetValue(objFind, "*c++*")
+        tFind.GetMethod("SearchGrid").Invoke(objFind, Nothing)
+        Assert.Equal(1, CInt(tFind.GetField("mnOccurences", ANY).GetValue(objFind)))
+        Assert.Equal(System.Drawing.Color.Yellow, objGrid.Rows(0).Cells(0).Style.BackColor)
+    End Sub
+
+    <Fact>
     Public Sub ColumnView_IsStoredAndReadBack()
         Dim objHandler As Object = TrustsReport()
 
