@@ -170,8 +170,8 @@ Partial Public Class BuiltinReports
                     End If
                 Else
                     MsgBox("Invalid Exported File." + vbCrLf + "The file must be generated from any one of the following built-in permission reports:" + vbCrLf + "1.List of permissions for folders." + vbCrLf + "2.List of permissions for specific users and groups on folders." + vbCrLf + "3.List of permissions for files." + vbCrLf + "4.List of permissions for specific users and groups on files.", MsgBoxStyle.Critical, mVariables.GStr_MsgCap)
-                    ' mblnExportFileValid is set False only on the two rejection paths. The catch below leaves
-                    ' it unchanged.
+                    ' mblnExportFileValid is set False on the two rejection paths and in the catch below, so
+                    ' the caller collects nothing against a rejected file.
                     mblnExportFileValid = False
                     Exit Sub
                 End If
@@ -186,6 +186,7 @@ Partial Public Class BuiltinReports
             ' one generic message and a log entry.
             MsgBox("Invalid file content." + vbCrLf + "The file must be generated from any one of the following built-in permission reports:" + vbCrLf + "1.List of permissions for folders." + vbCrLf + "2.List of permissions for specific users and groups on folders." + vbCrLf + "3.List of permissions for files." + vbCrLf + "4.List of permissions for specific users and groups on files.", MsgBoxStyle.Critical, mVariables.GStr_MsgCap)
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "ConvertHTMLToDataTable")
+            mblnExportFileValid = False
             Exit Sub
         End Try
     End Sub
@@ -337,6 +338,7 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             MsgBox("Invalid file content." + vbCrLf + "The file must be generated from any one of the following built-in permission reports:" + vbCrLf + "1.List of permissions for folders." + vbCrLf + "2.List of permissions for specific users and groups on folders." + vbCrLf + "3.List of permissions for files." + vbCrLf + "4.List of permissions for specific users and groups on files.", MsgBoxStyle.Critical, mVariables.GStr_MsgCap)
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "ConvertXLSXToDataTable")
+            mblnExportFileValid = False
             Exit Sub
         End Try
 
