@@ -417,6 +417,7 @@ Partial Public Class BuiltinReports
             If Not String.IsNullOrEmpty(strDomainName) Then
                 ' Keys are stored upper-case. A case-insensitive scan finds the entry whatever
                 ' casing strDomainName has.
+                SyncLock mdictDomainControllers
                 For Each objDomainEntry As KeyValuePair(Of String, DomainDCInfo) In mdictDomainControllers
                     If String.Equals(objDomainEntry.Key, strDomainName, StringComparison.InvariantCultureIgnoreCase) Then
                         objDomainInfo = objDomainEntry.Value
@@ -426,6 +427,7 @@ Partial Public Class BuiltinReports
                         Exit For
                     End If
                 Next
+                End SyncLock
                 If Not IsNothing(objDomainInfo) Then
                     strDCName = objDomainInfo.DCName
                     strUserName = objDomainInfo.UserName
