@@ -126,20 +126,22 @@ Partial Public Class BuiltinReports
                 mlstPendingGroups.Add(objGroupMember)
             ElseIf (id = ObjectType.User) Then
                 If Not String.IsNullOrEmpty(strAssLocation) Then
+                    SyncLock (mdictDomainControllers)
                     For Each strOU As KeyValuePair(Of String, DomainDCInfo) In mdictDomainControllers
                         If String.Equals(strOU.Key, strAssLocation, StringComparison.InvariantCultureIgnoreCase) Then
                             objDomain = strOU.Value
                             Exit For
                         End If
                     Next
+                    End SyncLock
                     If Not IsNothing(objDomain) Then
                         strDCName = objDomain.DCName
                         strUserName = objDomain.UserName
                         strUserPAssword = objDomain.Password
                         IsHasOperation = objDomain.IsHasRights
                     Else
-                        ' The cache is read without the lock, so the key is checked again inside
-                        ' it. Another caller may have added the same domain since that lookup, and
+                        ' The lock is released after the cache is read, so the key is checked again
+                        ' inside it. Another caller may have added the same domain since that lookup, and
                         ' Dictionary.Add throws on a duplicate key.
                         SyncLock (mdictDomainControllers)
                             GetDomainControllerInfo(strAssLocation, strOUContent, strDCName, strUserName, strUserPAssword, IsHasOperation)
