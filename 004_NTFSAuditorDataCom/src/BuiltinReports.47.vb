@@ -377,15 +377,17 @@ Partial Public Class BuiltinReports
                 If Not String.IsNullOrEmpty(domainuser) Then
 
                     ' The keys are stored upper-cased but compared here ignoring case, so
-                    ' "contoso" finds "CONTOSO". This search runs outside the lock, so a domain
-                    ' can be missed here and then added by another caller before the lock is
-                    ' taken.
+                    ' "contoso" finds "CONTOSO". The lock is released after this search, so a
+                    ' domain can be missed here and then added by another caller before the lock
+                    ' is taken again.
+                    SyncLock mdictDomainControllers
                     For Each objitem As KeyValuePair(Of String, DomainDCInfo) In mdictDomainControllers
                         If String.Equals(objitem.Key, domainuser, StringComparison.InvariantCultureIgnoreCase) Then
                             objDomainDCInfo = objitem.Value
                             Exit For
                         End If
                     Next
+                    End SyncLock
 
                     If (Not IsNothing(objDomainDCInfo)) Then
                         DCName = objDomainDCInfo.DCName
