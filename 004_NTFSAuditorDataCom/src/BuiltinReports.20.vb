@@ -249,6 +249,7 @@ Partial Public Class BuiltinReports
             ' run without domain controller details.
             If Not String.IsNullOrEmpty(strDomainforGetPermiison) Then
 
+                SyncLock mdictDomainControllers
                 For Each de As KeyValuePair(Of String, DomainDCInfo) In mdictDomainControllers
                     ' Matching ignores case, so an entry stored under the upper-cased domain
                     ' name is found whatever casing the caller uses.
@@ -258,6 +259,7 @@ Partial Public Class BuiltinReports
                         Exit For
                     End If
                 Next
+                End SyncLock
 
                 If Not IsNothing(dThisEntry) Then
                     g_strDomainName = dThisEntry.DCName
