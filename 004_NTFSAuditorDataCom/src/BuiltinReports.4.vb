@@ -181,8 +181,8 @@ Partial Public Class BuiltinReports
                 Next
             End If
         Catch ex As Exception
-            ' Error number 5 is logged with a fixed message instead of Err.Description.
-            If Err.Number = 5 Then
+            ' An access-denied error is logged with a fixed message instead of Err.Description.
+            If TypeOf ex Is UnauthorizedAccessException Then
                 WriteToLog(Err.Number, "Acess is denied", "Built-in Reports", "GetlistedSubfolderDACPermissions")
             Else
                 WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetlistedSubfolderDACPermissions")
@@ -419,8 +419,8 @@ Partial Public Class BuiltinReports
                 End If
             End If
         Catch ex As Exception
-            ' Error number 5 is logged with a fixed message instead of Err.Description.
-            If Err.Number = 5 Then
+            ' An access-denied error is logged with a fixed message instead of Err.Description.
+            If TypeOf ex Is UnauthorizedAccessException Then
                 WriteToLog(Err.Number, "Acess is denied", "Built-in Reports", "CheckFoldersAffectedbyDAC")
             Else
                 WriteToLog(Err.Number, Err.Description, "Built-in Reports", "CheckFoldersAffectedbyDAC")
