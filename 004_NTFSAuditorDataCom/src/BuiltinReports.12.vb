@@ -144,9 +144,9 @@ Partial Public Class BuiltinReports
                 End If
             End If
         Catch ex As Exception
-            ' Both branches end the sub, so no exception leaves this method. Error 5 only gets a
+            ' Both branches end the sub, so no exception leaves this method. An access-denied error only gets a
             ' different log message.
-            If Err.Number = 5 Then
+            If TypeOf ex Is UnauthorizedAccessException Then
                 WriteToLog(Err.Number, "Acess is denied", "Built-in Reports", "GetsubfolderAppliedPolicy")
                 Exit Sub
             Else
