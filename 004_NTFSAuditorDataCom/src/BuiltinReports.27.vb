@@ -428,9 +428,9 @@ Partial Public Class BuiltinReports
                 End If
 
             Catch ex As Exception
-                ' Error 5 is logged with a fixed "Access is denied" text instead of the exception
+                ' An access-denied error is logged with a fixed "Access is denied" text instead of the exception
                 ' message. Either way the error does not leave this method.
-                If Err.Number = 5 Then
+                If TypeOf ex Is UnauthorizedAccessException Then
                     WriteToLog(Err.Number, "Access is denied", "Built-in Reports", " SearchFileObjectPermission")
 
                 Else
