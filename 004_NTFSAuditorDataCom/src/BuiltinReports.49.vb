@@ -76,8 +76,8 @@ Partial Public Class BuiltinReports
             End If
 
         Catch ex As Exception
-            ' Error number 5 gets a fixed message, and any other error keeps its own description.
-            If (Err.Number = 5) Then
+            ' An access-denied error gets a fixed message, and any other error keeps its own description.
+            If TypeOf ex Is UnauthorizedAccessException Then
                 Call WriteToLog(Err.Number, "Access is denied", "Built-in Reports", "GetFolderListedAuditPermissions")
             Else
                 Call WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetFolderListedAuditPermissions")
