@@ -108,9 +108,9 @@ Partial Public Class BuiltinReports
             ' The shown code only ever sets the status to True, on a caught error, and never
             ' clears it, so the caller must start it at False.
             ValidiationStatus = True
-            ' Error number 5 is logged with the fixed text "Access is denied", and any other error
+            ' An access-denied error is logged with the fixed text "Access is denied", and any other error
             ' keeps its own description. Both paths leave the rest of this share unwalked.
-            If Err.Number = 5 Then
+            If TypeOf ex Is UnauthorizedAccessException Then
                 WriteToLog(Err.Number, "Access is denied", "Built-in Reports", "ValidateSubFilePermissions")
             Else
                 WriteToLog(Err.Number, Err.Description, "Built-in Reports", "ValidateSubFilePermissions")
