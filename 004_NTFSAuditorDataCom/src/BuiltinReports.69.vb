@@ -688,9 +688,9 @@ Partial Public Class BuiltinReports
             End If
             Exit Sub
         Catch exception As Exception
-            ' Error number 5 is logged with a fixed access-denied message instead of the exception
+            ' An access-denied error is logged with a fixed access-denied message instead of the exception
             ' text.
-            If Err.Number = 5 Then
+            If TypeOf exception Is UnauthorizedAccessException Then
                 WriteToLog(Err.Number, "Acess is denied", "Built-in Reports", "GetVulnerabilitiesSubFolderForEffectiveAccess")
             Else
                 WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetVulnerabilitiesSubFolderForEffectiveAccess")
