@@ -770,7 +770,7 @@ Partial Public Class BuiltinReports
                 End If
             End If
         Catch Ex As Exception
-            If Microsoft.VisualBasic.Err.Number = 5 Then
+            If TypeOf Ex Is UnauthorizedAccessException Then
                 Me.WriteToLog(Err.Number, "Acess is denied", "Built-in Reports", "GetVulnerabilitiesSubFolderForNestedGroupMembers")
             Else
                 Me.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetVulnerabilitiesSubFolderForNestedGroupMembers")
