@@ -448,7 +448,7 @@ Partial Public Class BuiltinReports
             End If
         Catch ex1 As Exception
 
-            If Err.Number = 5 Then
+            If TypeOf ex1 Is UnauthorizedAccessException Then
                 WriteToLog(Err.Number, "Acess is denied", "Built-in Reports", "GetVulnerabilitiesSubFolderForDifferentPermissionsFromParentFolder")
             Else
                 WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetVulnerabilitiesSubFolderForDifferentPermissionsFromParentFolder")
