@@ -284,7 +284,7 @@ NextRecord:
                 GetListedMemberShipInformation(mstrPermissionTable)
             End If
         Catch ex As Exception
-            If Err.Number = 5 Then
+            If TypeOf ex Is UnauthorizedAccessException Then
                 WriteToLog(Err.Number, "Access is denied", "Built-in Reports", "GetListedSubFilePermissions")
             Else
                 WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetListedSubFilePermissions")
