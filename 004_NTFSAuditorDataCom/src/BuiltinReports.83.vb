@@ -410,7 +410,7 @@ ExitSub:
 
 
         Catch ex As Exception
-            If Err.Number = 5 Then
+            If TypeOf ex Is UnauthorizedAccessException Then
                 Me.WriteToLog(Err.Number, "Access is denied", "Built-in Reports", "FindSubFilePermissionsAsync")
             Else
                 Me.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "FindSubFilePermissionsAsync")
