@@ -154,8 +154,8 @@ NextFolder:
             Await PowerSearchDetails()
 
         Catch ex As Exception
-            ' Error number 5 is logged with fixed text in place of its description.
-            If Err.Number = 5 Then
+            ' An access-denied error is logged with fixed text in place of its description.
+            If TypeOf ex Is UnauthorizedAccessException Then
                 WriteToLog(Err.Number, "Acess is denied", "Built-in Reports", "SearchSubFolderPermissions")
             Else
                 WriteToLog(Err.Number, Err.Description, "Built-in Reports", "SearchSubFolderPermissions")
