@@ -181,7 +181,7 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             ' Errors are logged, not rethrown, so a failure ends this share's processing without
             ' stopping the caller.
-            If Err.Number = 5 Then
+            If TypeOf ex Is UnauthorizedAccessException Then
                 WriteToLog(Err.Number, "Acess is denied", "Built-in Reports", "FindSubFolderDACPermissions")
             Else
                 WriteToLog(Err.Number, Err.Description, "Built-in Reports", "FindSubFolderDACPermissions")
