@@ -323,7 +323,7 @@ Err_Handler:
                         strPermission = Trim(acestringarray(1).Substring(12))
 
                     End If
-                    If acestringarray(2).Contains("Trustee:") Then
+                    If acestringarray.Length > 2 AndAlso acestringarray(2).Contains("Trustee:") Then
 
                         ' Substring(8) skips the 8 characters of "Trustee:", so "Trustee:
                         ' Everyone" becomes "Everyone".
