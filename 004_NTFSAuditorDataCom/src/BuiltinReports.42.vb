@@ -542,11 +542,11 @@ Partial Public Class BuiltinReports
             ' The empty filter selects every row. The sort on UserName decides the order in which
             ' rows are written.
             Dim SortedResult As DataRow() = FinalTable.Select("", "UserName ASC")
-            ' CopyToDataTable throws InvalidOperationException when the array is empty. With no
-            ' source-side rows, the Catch logs it and nothing is inserted for either side. The
-            ' same happens at the destination call below, after the source rows are already
+            ' CopyToDataTable throws InvalidOperationException when the array is empty, so with no
+            ' source-side rows an empty copy of the table's layout is taken instead. The
+            ' destination call below still throws on an empty array, after every row is
             ' written.
-            Dim Results As DataTable = SortedResult.CopyToDataTable()
+            Dim Results As DataTable = If(SortedResult.Length > 0, SortedResult.CopyToDataTable(), FinalTable.Clone())
             For intVariable As Integer = 0 To SortedResult.Length - 1
                 ' CType to String throws InvalidCastException for a DBNull cell; the Catch then
                 ' logs it and the rest of both sides is not written. Source rows go in first,
