@@ -79,11 +79,31 @@ Public Class AuditorTests
     End Sub
 
     <Fact>
+    Public Sub InheritOnlyRuleAppliesToSubfoldersAndFilesOnly()
+        Dim objReports As New NTFSAuditorDataCom.BuiltinReports()
+        Dim strAppliesTo As String = String.Empty
+        Dim objRule As New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier("S-1-1-0"), System.Security.AccessControl.FileSystemRights.Modify, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.InheritOnly, System.Security.AccessControl.AccessControlType.Allow)
+
+        objReports.GetObjectNameToWhichACLApplies(objRule, strAppliesTo)
+
+        Assert.Equal("subfolders and files only", strAppliesTo)
+    End Sub
+
+    <Fact>
     Public Sub GuestAccountsTakeNothingFromAuthenticatedUsers()
         Dim objReports As New NTFSAuditorDataCom.BuiltinReports()
 
         Assert.True(objReports.IsGuestAccount("S-1-5-21-100-200-300-501"))
         Assert.False(objReports.IsGuestAccount("S-1-5-21-100-200-300-1105"))
+    End Sub
+
+    <Fact>
+    Public Sub AccountIsAGuestOnlyByItsWholeRelativeId()
+        Dim objReports As New NTFSAuditorDataCom.BuiltinReports()
+
+        Assert.False(objReports.IsGuestAccount("S-1-5-21-100-200-300-1501"))
+        Assert.False(objReports.IsGuestAccount("S-1-5-21-100-200-300-2514"))
+        Assert.True(objReports.IsGuestAccount("S-1-5-21-100-200-300-514"))
     End Sub
 
     <Fact>
@@ -156,12 +176,45 @@ Public Class AuditorTests
     End Sub
 
     <Fact>
+    Public Sub CompareWithAnExportedReportKeepsItsRowsWhenTheFolderHasNone()
+        Dim dtExported As DataTable = CompareRows(7, {"\\SRV\data", "hr", "Everyone", "Allow", "No", "Modify", "This folder only"})
+
+        Assert.Equal(New List(Of String) From {"\\SRV\data(C)|Everyone|"},
+                     RunCompare("CompareExportAndSharedFolderDataTables", "mstrPermissionTable", "tblCompareExportFile-FolderSecurity", CompareRows(7), dtExported, "[Folder Path], [User Name], [Change Type]"))
+    End Sub
+
+    <Fact>
+    Public Sub ExportedCsvWithOneHeaderLineKeepsItsFirstRow()
+        Dim strFile As String = Path.Combine(NewDataFolder(), "export.csv")
+        File.WriteAllLines(strFile, {"""NTFS Security Auditor v5"",""1/1/2024""", "", """Report Name"",""List of permissions for folders""", "",
+                                     """Folder Path"",""Sub-Folders"",""User Name"",""Access Type"",""Inherited"",""Security"",""Apply To""",
+                                     """\\SRV\data"",""hr"",""Everyone"",""Allow"",""No"",""Read"",""This folder only""",
+                                     """\\SRV\data"",""hr"",""Admins"",""Allow"",""No"",""Full Control"",""This folder only"""})
+        Dim objReports As New NTFSAuditorDataCom.BuiltinReports()
+        ' Its temporary copy goes to the log's folder, as 015 hands it on.
+        objReports.ErrorLogFileName = Path.Combine(Path.GetDirectoryName(strFile), "PelveraNTFSSecurityManagementSuiteErrorLog.Log")
+        Dim enFlags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        GetType(NTFSAuditorDataCom.BuiltinReports).GetMethod("ConvertCSVToDataTable", enFlags).Invoke(objReports, New Object() {strFile})
+
+        Dim dtRows As DataTable = CType(GetType(NTFSAuditorDataCom.BuiltinReports).GetField("dtCSVSource", enFlags).GetValue(objReports), DataTable)
+        Assert.Equal(New String() {"Everyone", "Admins"}, dtRows.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("User Name"))).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub CompareOfTwoFoldersMatchesAccountsAndKeepsOnlyTheNewOnesUnmarked()
         Dim dtSource As DataTable = CompareRows(9, {"SRC", "data", "hr", "\\SRC\data", "Everyone", "Read", "Allow", "No", "This folder only"})
         Dim dtTarget As DataTable = CompareRows(9, {"DST", "data", "hr", "\\DST\data", "Everyone", "Read", "Allow", "No", "This folder only"}, {"DST", "data", "hr", "\\DST\data", "Admins", "Full Control", "Allow", "No", "This folder only"})
 
         Assert.Equal(New List(Of String) From {"DST|Admins|", "DST|Everyone|Matched", "SRC|Everyone|Matched"},
                      RunCompare("ComparisonTable", "strCompResultTableName", "tblCompare-FolderSecurity", dtSource, dtTarget, "[Host Name], [User Name], [Change Type]"))
+    End Sub
+
+    <Fact>
+    Public Sub CompareOfTwoFoldersKeepsTheTargetsRowsWhenTheSourceHasNone()
+        Dim dtTarget As DataTable = CompareRows(9, {"DST", "data", "hr", "\\DST\data", "Everyone", "Read", "Allow", "No", "This folder only"})
+
+        Assert.Equal(New List(Of String) From {"DST|Everyone|"},
+                     RunCompare("ComparisonTable", "strCompResultTableName", "tblCompare-FolderSecurity", CompareRows(9), dtTarget, "[Host Name], [User Name], [Change Type]"))
     End Sub
 
     <Fact>
