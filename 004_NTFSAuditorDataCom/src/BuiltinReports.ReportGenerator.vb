@@ -418,15 +418,14 @@ Partial Public Class BuiltinReports
                 ' Keys are stored upper-case. A case-insensitive scan finds the entry whatever
                 ' casing strDomainName has.
                 SyncLock mdictDomainControllers
-                For Each objDomainEntry As KeyValuePair(Of String, DomainDCInfo) In mdictDomainControllers
-                    If String.Equals(objDomainEntry.Key, strDomainName, StringComparison.InvariantCultureIgnoreCase) Then
-                        objDomainInfo = objDomainEntry.Value
-                        ' This changes the shared cached object, so its ServerName is whatever
-                        ' the most recent caller passed in.
-                        objDomainInfo.ServerName = serverName
-                        Exit For
-                    End If
-                Next
+                    For Each objDomainEntry As KeyValuePair(Of String, DomainDCInfo) In mdictDomainControllers
+                        If String.Equals(objDomainEntry.Key, strDomainName, StringComparison.InvariantCultureIgnoreCase) Then
+                            ' A copy, so the shared cached entry keeps its ServerName.
+                            objDomainInfo = New DomainDCInfo With {.DomainName = objDomainEntry.Value.DomainName, .DCName = objDomainEntry.Value.DCName, .UserName = objDomainEntry.Value.UserName, .Password = objDomainEntry.Value.Password, .IsHasRights = objDomainEntry.Value.IsHasRights}
+                            objDomainInfo.ServerName = serverName
+                            Exit For
+                        End If
+                    Next
                 End SyncLock
                 If Not IsNothing(objDomainInfo) Then
                     strDCName = objDomainInfo.DCName
@@ -454,6 +453,8 @@ Partial Public Class BuiltinReports
                                 .ServerName = serverName
                             }
                             mdictDomainControllers.Add(strDomainName.ToUpper(), objDomainInfo)
+                        Else
+                            objDomainInfo = New DomainDCInfo With {.DomainName = strDomainName, .DCName = strDCName, .UserName = strUserName, .Password = strPassword, .IsHasRights = hasRights, .ServerName = serverName}
                         End If
                     End SyncLock
                 End If
