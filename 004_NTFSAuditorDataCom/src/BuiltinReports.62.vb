@@ -526,7 +526,7 @@ Partial Public Class BuiltinReports
             End If
 
             Dim strError() As String
-            If IncludeErrorDetails = True Then
+            If IncludeErrorDetails = True AndAlso Not File.Exists(strCurrentFolder) Then
                 strError = Directory.GetDirectories(strCurrentFolder)
             End If
 
