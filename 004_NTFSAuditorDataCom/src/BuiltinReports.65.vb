@@ -112,7 +112,7 @@ Partial Public Class BuiltinReports
             ' When error details are requested, a folder whose subfolders cannot be listed throws
             ' here. The Catch block then records it as an error row instead of leaving it out
             ' silently.
-            If IncludeErrorDetails = True Then
+            If IncludeErrorDetails = True AndAlso Not File.Exists(strSubFolderPath) Then
                 subdir = Directory.GetDirectories(strSubFolderPath)
             End If
 
