@@ -435,7 +435,7 @@ Partial Public Class BuiltinReports
                 strUserWithDomain = GetShareFolderNameFromUNCPath(strFolderpath)
                 strUserWithDomain = Path.GetFileName(strUserWithDomain)
             End If
-            If IncludeErrorDetails Then
+            If IncludeErrorDetails AndAlso Not File.Exists(strFolderpath) Then
                 ' Only the exception matters here. When the folder can't be listed, control jumps
                 ' to the handler, which records an error row for this folder.
                 Dim str() As String = Directory.GetDirectories(strFolderpath)
