@@ -70,7 +70,7 @@ Partial Public Class BuiltinReports
                 strsharedfolder = GetShareFolderNameFromUNCPath(strValidatePath)
                 strsharedfolder = System.IO.Path.GetFileName(strsharedfolder)
             End If
-            If IncludeErrorDetails Then
+            If IncludeErrorDetails AndAlso Not File.Exists(strValidatePath) Then
                 ' The returned list is not used. The call is here so that a folder that cannot be
                 ' listed throws now, and the Catch block records it as a row carrying the error
                 ' text.
