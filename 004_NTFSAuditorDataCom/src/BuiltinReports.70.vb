@@ -56,7 +56,7 @@ Partial Public Class BuiltinReports
                 strServer = System.IO.Path.GetFileName(strServer)
 
             End If
-            If IncludeErrorDetails Then
+            If IncludeErrorDetails AndAlso Not File.Exists(strFolderPath) Then
                 ' The returned list is not read. Listing the subfolders here makes a folder that
                 ' cannot be listed throw before any row is written, so with IncludeErrorDetails on
                 ' it is reported through the error rows in Catch.
