@@ -297,7 +297,7 @@ Partial Public Class BuiltinReports
             End If
             ' When error details are on, listing the subfolders first makes an unreadable folder
             ' throw before its ACL is read, so it is recorded in the error tables.
-            If IncludeErrorDetails Then
+            If IncludeErrorDetails AndAlso Not File.Exists(strFolderPath) Then
                 arySubFolders = Directory.GetDirectories(strFolderPath)
             End If
             folderAcl = Directory.GetAccessControl(strFolderPath)
