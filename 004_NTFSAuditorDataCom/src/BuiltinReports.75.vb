@@ -493,7 +493,7 @@ Partial Public Class BuiltinReports
                 strShareFolder1 = GetShareFolderNameFromUNCPath(Path)
                 strShareFolder1 = System.IO.Path.GetFileName(strShareFolder1)
             End If
-            If IncludeErrorDetails Then
+            If IncludeErrorDetails AndAlso Not File.Exists(Path) Then
                 ' Listing the subfolders makes an unreadable folder throw before its ACL is read.
                 ' With error details on, it then reaches the catch block and is written as an
                 ' error row.
