@@ -242,6 +242,8 @@ Partial Public Class BuiltinReports
                     ElseIf strActualDomainName = "Well Known Sid" Then
                         strObjectType = "Well Known Sid"
                         objObjectType = mGlob.ObjectType.WellKnownSid
+                    Else
+                        strObjectType = strActualDomainName
                     End If
                     ' Account status is looked up only for users, and only when a domain
                     ' controller name is available.
