@@ -131,6 +131,8 @@ Partial Public Class BuiltinReports
                 ElseIf accountType = "Well Known Sid" Then
                     objectTypeText = "Well Known Sid"
                     objectTypeValue = mGlob.ObjectType.WellKnownSid
+                Else
+                    objectTypeText = accountType
                 End If
 
                 'code added for Object Status.
