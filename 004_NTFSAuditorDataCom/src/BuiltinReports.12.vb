@@ -144,8 +144,8 @@ Partial Public Class BuiltinReports
                 End If
             End If
         Catch ex As Exception
-            ' Both branches end the sub, so no exception leaves this method. An access-denied error only gets a
-            ' different log message.
+            ' Both branches end the sub, so no exception leaves this method. An access-denied
+            ' error only gets a different log message.
             If TypeOf ex Is UnauthorizedAccessException Then
                 WriteToLog(Err.Number, "Acess is denied", "Built-in Reports", "GetsubfolderAppliedPolicy")
                 Exit Sub
