@@ -428,8 +428,8 @@ Partial Public Class BuiltinReports
                 End If
 
             Catch ex As Exception
-                ' An access-denied error is logged with a fixed "Access is denied" text instead of the exception
-                ' message. Either way the error does not leave this method.
+                ' An access-denied error is logged with a fixed "Access is denied" text instead of
+                ' the exception message. Either way the error does not leave this method.
                 If TypeOf ex Is UnauthorizedAccessException Then
                     WriteToLog(Err.Number, "Access is denied", "Built-in Reports", " SearchFileObjectPermission")
 
