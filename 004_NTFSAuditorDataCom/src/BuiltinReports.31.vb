@@ -124,8 +124,8 @@ PopulateDBWithBasicAccounts:
                 PopulateDBWithBasicAccounts(ExcInh, strShareName, strShareFolderName, strFilePath, Username, InheritanceType, "", "", NotifyPropagateInh, ObjectType)
             End If
         Catch ex As System.Exception
-            ' Inside the Catch, Err reflects the caught exception. An access-denied error is logged with fixed
-            ' text and every other error with its own description. Nothing is rethrown, so one
+            ' Inside the Catch, Err reflects the caught exception. An access-denied error is logged
+            ' with fixed text and every other error with its own description. Nothing is rethrown, so one
             ' unreadable path does not stop the caller.
             If TypeOf ex Is UnauthorizedAccessException Then
                 WriteToLog(Err.Number, "Access is denied", "Built-in Reports", "GetFileListedPermission")
