@@ -108,8 +108,8 @@ Partial Public Class BuiltinReports
             ' The shown code only ever sets the status to True, on a caught error, and never
             ' clears it, so the caller must start it at False.
             ValidiationStatus = True
-            ' An access-denied error is logged with the fixed text "Access is denied", and any other error
-            ' keeps its own description. Both paths leave the rest of this share unwalked.
+            ' An access-denied error is logged with the fixed text "Access is denied", and any
+            ' other error keeps its own description. Both paths leave the rest of this share unwalked.
             If TypeOf ex Is UnauthorizedAccessException Then
                 WriteToLog(Err.Number, "Access is denied", "Built-in Reports", "ValidateSubFilePermissions")
             Else
