@@ -690,8 +690,8 @@ Partial Public Class BuiltinReports
             End If
             Exit Sub
         Catch exception As Exception
-            ' An access-denied error is logged with a fixed access-denied message instead of the exception
-            ' text.
+            ' An access-denied error is logged with a fixed access-denied message instead of the
+            ' exception text.
             If TypeOf exception Is UnauthorizedAccessException Then
                 WriteToLog(Err.Number, "Acess is denied", "Built-in Reports", "GetVulnerabilitiesSubFolderForEffectiveAccess")
             Else
