@@ -473,7 +473,7 @@ Partial Public Class BuiltinReports
                 Next
             End If
         Catch ex As Exception
-            If Err.Number = 5 Then
+            If TypeOf ex Is UnauthorizedAccessException Then
 
                 WriteToLog(Err.Number, "Acess is denied", "Built-in Reports", "GetVulnerabilitiesSubFolderForExplicitPermissions")
             Else
