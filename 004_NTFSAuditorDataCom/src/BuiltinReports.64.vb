@@ -355,9 +355,9 @@ Partial Public Class BuiltinReports
                 End If
             End If
         Catch ex As Exception
-            ' Error number 5 gets a fixed message, and every other error keeps its description.
+            ' An access-denied error gets a fixed message, and every other error keeps its description.
             ' Either way this share is abandoned and the caller moves on to the next one.
-            If Err.Number = 5 Then
+            If TypeOf ex Is UnauthorizedAccessException Then
                 WriteToLog(Err.Number, "Acess is denied", "Built-in Reports", "GetVulnerabiltiesSubFolderForBrokenInheritance")
             Else
                 WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetVulnerabiltiesSubFolderForBrokenInheritance")
