@@ -387,8 +387,8 @@ Partial Public Class BuiltinReports
             End If
 
         Catch ex As Exception
-            ' Error number 5 is logged with fixed text instead of its description.
-            If Err.Number = 5 Then
+            ' An access-denied error is logged with fixed text instead of its description.
+            If TypeOf ex Is UnauthorizedAccessException Then
                 WriteToLog(Err.Number, "Acess is denied", "Built-in Reports", "GetVulnerabilitiesSubFolderForDestructiveAccess")
             Else
                 WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetVulnerabilitiesSubFolderForDestructiveAccess")
