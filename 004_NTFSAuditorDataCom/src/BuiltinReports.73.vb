@@ -242,9 +242,9 @@ Partial Public Class BuiltinReports
 
             Return
         Catch ex As Exception
-            ' Error number 5 is logged with a fixed message. All other errors keep their own
+            ' An access-denied error is logged with a fixed message. All other errors keep their own
             ' description.
-            If Err.Number = 5 Then
+            If TypeOf ex Is UnauthorizedAccessException Then
                 WriteToLog(Err.Number, "Acess is denied", "Built-in Reports", "GetVulnerabilitiesSubFolderForEveryOne")
             Else
                 WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetVulnerabilitiesSubFolderForEveryOne")
