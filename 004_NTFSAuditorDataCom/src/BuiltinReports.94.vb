@@ -103,9 +103,9 @@ Partial Public Class BuiltinReports
 
         Catch ex As Exception
 
-            ' Error number 5 gets a fixed access-denied message. All other errors keep their own
+            ' An access-denied error gets a fixed access-denied message. All other errors keep their own
             ' description.
-            If Err.Number = 5 Then
+            If TypeOf ex Is UnauthorizedAccessException Then
                 WriteToLog(Err.Number, "Acess is denied", "Built-in Reports", "SearchSubFolderAuditPermissions")
             Else
                 WriteToLog(Err.Number, Err.Description, "Built-in Reports", "SearchSubFolderAuditPermissions")
@@ -205,7 +205,7 @@ Partial Public Class BuiltinReports
             Await PowerSearchDetails()
 
         Catch ex As Exception
-            If Err.Number = 5 Then
+            If TypeOf ex Is UnauthorizedAccessException Then
                 WriteToLog(Err.Number, "Access is denied", "Built-in Reports", "SearchSubFilePermissions")
             Else
                 WriteToLog(Err.Number, Err.Description, "Built-in Reports", "SearchSubFilePermissions")
