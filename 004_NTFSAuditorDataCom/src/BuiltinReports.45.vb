@@ -82,6 +82,7 @@ Partial Public Class BuiltinReports
             CloseSQLConnection(connection, True)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFolderSecuritySQL")
+            If connection IsNot Nothing Then connection.Close()
         Finally
             connection = Nothing
             myCmd = Nothing
