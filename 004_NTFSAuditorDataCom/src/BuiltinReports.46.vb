@@ -72,6 +72,8 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             StoreBasicCompareFolderProperties = False
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFolderProperties")
+            If RecordSet IsNot Nothing Then NTFSSecurityManagementSuiteCommon.mGlob.CloseRecordset(RecordSet, True)
+            If Conn IsNot Nothing Then NTFSSecurityManagementSuiteCommon.mGlob.CloseConnection(Conn)
         Finally
             Conn = Nothing
             RecordSet = Nothing
@@ -127,6 +129,7 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             StoreBasicCompareFolderPropertiesInSQL = False
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "StoreBasicCompareFolderPropertiesInSql")
+            If objConnetion IsNot Nothing Then objConnetion.Close()
         Finally
 
         End Try
@@ -203,6 +206,8 @@ Partial Public Class BuiltinReports
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "StoreComparisonFolderSecurity")
+            If RecordSet IsNot Nothing Then NTFSSecurityManagementSuiteCommon.mGlob.CloseRecordset(RecordSet, True)
+            If Conn IsNot Nothing Then NTFSSecurityManagementSuiteCommon.mGlob.CloseConnection(Conn)
         End Try
         Return bResult
     End Function
@@ -251,6 +256,7 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             bResult = False
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "StoreComparisonFolderSecuritySQL")
+            If objConnetion IsNot Nothing Then objConnetion.Close()
 
         Finally
             objConnetion = Nothing
@@ -325,6 +331,8 @@ Partial Public Class BuiltinReports
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "StoreComparisonFolderSecurity")
+            If RecordSet IsNot Nothing Then NTFSSecurityManagementSuiteCommon.mGlob.CloseRecordset(RecordSet, True)
+            If Conn IsNot Nothing Then NTFSSecurityManagementSuiteCommon.mGlob.CloseConnection(Conn)
         End Try
         Return bResult
     End Function
@@ -367,6 +375,7 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             bResult = False
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "StoreComparisonFolderSecuritySQL")
+            If objConnetion IsNot Nothing Then objConnetion.Close()
 
         Finally
             objConnetion = Nothing
