@@ -493,6 +493,7 @@ L1:
             CloseSQLConnection(objConnection, True)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFolderSecuritySQLForNestedGroups")
+            If objConnection IsNot Nothing Then objConnection.Close()
         Finally
             objConnection = Nothing
             objCommand = Nothing
