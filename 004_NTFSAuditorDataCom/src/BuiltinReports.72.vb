@@ -424,6 +424,8 @@ Partial Public Class BuiltinReports
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFolderSecurityNestedGroupsForVulnerabilities")
+            If rsADO IsNot Nothing Then mGlob.CloseRecordset(rsADO, True)
+            If cnADO IsNot Nothing Then mGlob.CloseConnection(cnADO)
         Finally
             cnADO = Nothing
             rsADO = Nothing
@@ -494,6 +496,7 @@ Partial Public Class BuiltinReports
             CloseSQLConnection(cn, True)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFolderSecuritySQLForNestedGroups")
+            If cn IsNot Nothing Then cn.Close()
         Finally
             cn = Nothing
             cmd = Nothing
