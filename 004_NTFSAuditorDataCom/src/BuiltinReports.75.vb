@@ -274,6 +274,7 @@ Partial Public Class BuiltinReports
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFolderSecurityForEffectiveAccessInVulnerabilitiesSQL")
+            If connect2 IsNot Nothing Then connect2.Close()
         Finally
             connect2 = Nothing
             contact2 = Nothing
