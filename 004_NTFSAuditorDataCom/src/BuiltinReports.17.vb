@@ -422,12 +422,14 @@ Partial Public Class BuiltinReports
                 ' supplies the domain controller plus the user name, password and rights flag used
                 ' for the status query below.
                 If Not VB.IsNothing(mdictDomainControllers) AndAlso mdictDomainControllers.Count > 0 Then
-                    For Each pair As KeyValuePair(Of String, DomainDCInfo) In mdictDomainControllers
-                        If String.Equals(pair.Key, strDomainName, StringComparison.InvariantCultureIgnoreCase) Then
-                            dcInfo = pair.Value
-                            Exit For
-                        End If
-                    Next
+                    SyncLock mdictDomainControllers
+                        For Each pair As KeyValuePair(Of String, DomainDCInfo) In mdictDomainControllers
+                            If String.Equals(pair.Key, strDomainName, StringComparison.InvariantCultureIgnoreCase) Then
+                                dcInfo = pair.Value
+                                Exit For
+                            End If
+                        Next
+                    End SyncLock
                 End If
                 If Not VB.IsNothing(dcInfo) Then
                     AssignedDomainController = dcInfo.DCName
@@ -444,12 +446,14 @@ Partial Public Class BuiltinReports
                     If AssignedDomainController = String.Empty Then
                         WriteToLog(0, "Unable to find domain controller.The reported information may be incorrect", "Built-in Reports", "StoreEffectivePermissionForUser")
                     Else
-                        If Not mdictDomainControllers.ContainsKey(strDomainName.ToUpper) Then
-                            ' The key is upper-cased so the same domain given in a different case
-                            ' reuses this entry. The entry records the current user name, password
-                            ' and rights flag.
-                            mdictDomainControllers.Add(strDomainName.ToUpper, New DomainDCInfo With {.DomainName = strDomainName, .DCName = AssignedDomainController, .UserName = mstrDomainUserName, .Password = mstrDomainPassword, .IsHasRights = mblnHasRights})
-                        End If
+                        SyncLock mdictDomainControllers
+                            If Not mdictDomainControllers.ContainsKey(strDomainName.ToUpper) Then
+                                ' The key is upper-cased so the same domain given in a different case
+                                ' reuses this entry. The entry records the current user name, password
+                                ' and rights flag.
+                                mdictDomainControllers.Add(strDomainName.ToUpper, New DomainDCInfo With {.DomainName = strDomainName, .DCName = AssignedDomainController, .UserName = mstrDomainUserName, .Password = mstrDomainPassword, .IsHasRights = mblnHasRights})
+                            End If
+                        End SyncLock
                     End If
 
 
