@@ -546,12 +546,12 @@ Partial Public Class BuiltinReports
                     ' Keys are stored uppercased at the Add below, so the lookup scans with a
                     ' case-insensitive compare instead of indexing with the raw domain name.
                     SyncLock mdictDomainControllers
-                    For Each objDomainEntry As KeyValuePair(Of String, DomainDCInfo) In mdictDomainControllers
-                        If String.Equals(objDomainEntry.Key, strUserDomain, StringComparison.InvariantCultureIgnoreCase) Then
-                            objDomainInfo = objDomainEntry.Value
-                            Exit For
-                        End If
-                    Next
+                        For Each objDomainEntry As KeyValuePair(Of String, DomainDCInfo) In mdictDomainControllers
+                            If String.Equals(objDomainEntry.Key, strUserDomain, StringComparison.InvariantCultureIgnoreCase) Then
+                                objDomainInfo = objDomainEntry.Value
+                                Exit For
+                            End If
+                        Next
                     End SyncLock
 
                     If Not IsNothing(objDomainInfo) Then
