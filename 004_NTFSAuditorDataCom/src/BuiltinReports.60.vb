@@ -126,13 +126,13 @@ Partial Public Class BuiltinReports
                 mlstPendingGroups.Add(objGroupMember)
             ElseIf (id = ObjectType.User) Then
                 If Not String.IsNullOrEmpty(strAssLocation) Then
-                    SyncLock (mdictDomainControllers)
-                    For Each strOU As KeyValuePair(Of String, DomainDCInfo) In mdictDomainControllers
-                        If String.Equals(strOU.Key, strAssLocation, StringComparison.InvariantCultureIgnoreCase) Then
-                            objDomain = strOU.Value
-                            Exit For
-                        End If
-                    Next
+                    SyncLock mdictDomainControllers
+                        For Each strOU As KeyValuePair(Of String, DomainDCInfo) In mdictDomainControllers
+                            If String.Equals(strOU.Key, strAssLocation, StringComparison.InvariantCultureIgnoreCase) Then
+                                objDomain = strOU.Value
+                                Exit For
+                            End If
+                        Next
                     End SyncLock
                     If Not IsNothing(objDomain) Then
                         strDCName = objDomain.DCName
@@ -140,9 +140,9 @@ Partial Public Class BuiltinReports
                         strUserPAssword = objDomain.Password
                         IsHasOperation = objDomain.IsHasRights
                     Else
-                        ' The lock is released after the cache is read, so the key is checked again
-                        ' inside it. Another caller may have added the same domain since that lookup, and
-                        ' Dictionary.Add throws on a duplicate key.
+                        ' The lookup above held the lock only while reading, so the key is checked
+                        ' again inside it. Another caller may have added the same domain since that
+                        ' lookup, and Dictionary.Add throws on a duplicate key.
                         SyncLock (mdictDomainControllers)
                             GetDomainControllerInfo(strAssLocation, strOUContent, strDCName, strUserName, strUserPAssword, IsHasOperation)
 
