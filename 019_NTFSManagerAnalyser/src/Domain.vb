@@ -560,8 +560,10 @@ L1:
 		Try
 			Dim BReg_key As Microsoft.Win32.RegistryKey
 			
-			BReg_key = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, strHostName)
-			BReg_key = BReg_key.OpenSubKey(Registrypath, False)
+			Using BReg_base As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, strHostName)
+				BReg_key = BReg_base.OpenSubKey(Registrypath, False)
+				If Not BReg_key Is Nothing Then BReg_key.Close()
+			End Using
 			BBol_Result = True
 			IsRegistryAccessAllowed = BBol_Result
 		Catch ex As Exception
