@@ -775,7 +775,10 @@ errHandler:
         Dim m_regaccess As Boolean = False
         Try
 
-            rgKey = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, strHostName).OpenSubKey(Registrypath, False)
+            Using rgBaseKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, strHostName)
+                rgKey = rgBaseKey.OpenSubKey(Registrypath, False)
+                If Not rgKey Is Nothing Then rgKey.Close()
+            End Using
             m_regaccess = True
             Return m_regaccess
         Catch ex As Exception
