@@ -376,8 +376,10 @@ Partial Public Class frmModifyPermissions
             ' The result is True only when both opens return without throwing. OpenSubKey returns
             ' Nothing for a missing key instead of throwing, so an absent key still counts as
             ' access allowed.
-            registryKey = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, strHostName)
-            registryKey = registryKey.OpenSubKey(Registrypath, False)
+            Using baseKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, strHostName)
+                registryKey = baseKey.OpenSubKey(Registrypath, False)
+                If Not registryKey Is Nothing Then registryKey.Close()
+            End Using
             accessAllowed = True
             result = accessAllowed
         Catch ex As Exception
