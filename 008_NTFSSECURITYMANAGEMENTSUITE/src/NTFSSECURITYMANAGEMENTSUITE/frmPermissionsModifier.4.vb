@@ -803,9 +803,11 @@ Partial Public Class frmPermissionsModifier
             ' True means the remote LocalMachine hive opened and opening the subkey did not throw.
             ' OpenSubKey returns Nothing instead of throwing when the key is missing. Any
             ' exception leaves the function result at its default of False.
-            Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, strHostName)
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, strHostName)
 
-            reg = key.OpenSubKey(Registrypath, False)
+                reg = key.OpenSubKey(Registrypath, False)
+                If Not reg Is Nothing Then reg.Close()
+            End Using
             blResult = True
             IsRegistryAccessAllowed = blResult
         Catch ex As Exception
