@@ -126,6 +126,7 @@ Cleanup:
 
 ' Any error returns False without logging.
 ErrorHandler:
+        If Not (lobj_Connection Is Nothing) Then CloseConnection(lobj_Connection)
         Zap = False
         Exit Function
     End Function
