@@ -655,6 +655,7 @@ Err_Handle:
         Catch ex As Exception
 
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Common-mGlob", "ZapSQLTable")
+            If Not (objCnSrc Is Nothing) Then CloseDBConnectionEx(objCnSrc)
 
         End Try
 
