@@ -321,6 +321,7 @@ ErrorHandler:
         CloseConnection(ado_Conn)
         Return True
 Errorhandler:
+        If Not (ado_Conn Is Nothing) Then CloseConnection(ado_Conn)
         Return False
     End Function
 
@@ -346,6 +347,7 @@ Errorhandler:
             CloseDBConnectionEx(TempConnectionObject)
         Catch ex As Exception
             WriteToLogFile(NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), Err.Number, Err.Description, "Schedule", "ZapSQLTable", "")
+            If Not (TempConnectionObject Is Nothing) Then CloseDBConnectionEx(TempConnectionObject)
         End Try
         Return resultTemp
     End Function
