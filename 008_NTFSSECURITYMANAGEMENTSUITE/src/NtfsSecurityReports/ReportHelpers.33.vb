@@ -478,6 +478,7 @@ Partial Module ReportHelpers
 
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "ZapSQLTable")
+            If Not (objSQLConnection Is Nothing) Then CloseDBConnectionEx(objSQLConnection)
 
         End Try
     End Function
