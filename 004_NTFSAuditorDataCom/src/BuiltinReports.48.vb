@@ -268,10 +268,12 @@ Partial Public Class BuiltinReports
                 rootSearcher.PageSize = 999
                 rootSearcher.SizeLimit = 0
                 rootSearcher.AttributeScopeQuery = "member"
-                For Each sResultSet As SearchResult In rootSearcher.FindAll
+                Using colResults As SearchResultCollection = rootSearcher.FindAll
+                For Each sResultSet As SearchResult In colResults
                     ' Reset for each result so that a value from an earlier sibling is never
                     ' appended.
                     blnIfDuplicate = ""
+                    Dim strPrevPath As String = strTraversedPath
                     GetGroupTypeFromPath(sResultSet.Path, intGrpTyp)
                     If intGrpTyp <> 2 Then
                         blnLoop = GroupHasMember(sResultSet.Path, strMemberName, blnIfDuplicate)
@@ -283,15 +285,18 @@ Partial Public Class BuiltinReports
                         If blnLoop = True Then Exit For
                         blnLoop = GetMemberofGroups(sResultSet.Path, strMemberName, strTraversedPath, lstVisited)
                         If blnLoop = True Then Exit For
-                        ' Undoes the append above before the next sibling. Replace removes every
-                        ' match: with "A->B->C" and a value of "B", the result is "A->C".
-                        strTraversedPath = strTraversedPath.Replace("->" & blnIfDuplicate, "")
+                        ' Undoes the append above before the next sibling, restoring the path
+                        ' as it was before this result.
+                        strTraversedPath = strPrevPath
                     End If
                 Next
+                End Using
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetMemberofGroups")
         Finally
+            If rootSearcher IsNot Nothing Then rootSearcher.Dispose()
+            If rootDirectoryEntry IsNot Nothing Then rootDirectoryEntry.Dispose()
             rootDirectoryEntry = Nothing
             rootSearcher = Nothing
         End Try
