@@ -747,12 +747,13 @@ Partial Public Class BuiltinReports
                             ' The domain group is added to the traversed path before the lookup so
                             ' that nested results extend it. On a miss it is taken out again,
                             ' leaving only the chain that led to a hit.
+                            Dim strPrevTraversedPath As String = strtraversedpath
                             strtraversedpath = strtraversedpath & "->" & tmpgroupname
                             blnCheckNestedGroup = GetUserMembershipFromDCgroups(objDCDetails, tmpgroupname, strUserName, strtraversedpath)
                             If blnCheckNestedGroup = True Then
                                 Exit For
                             Else
-                                strtraversedpath = strtraversedpath.Replace("->" & tmpgroupname, "")
+                                strtraversedpath = strPrevTraversedPath
                             End If
 
                         End If
