@@ -584,12 +584,13 @@ Partial Public Class BuiltinReports
                             ' The domain group is added to the traversal path before recursing
                             ' so that deeper calls extend it. On a miss it is removed again,
                             ' so the path shows only the chain that led to a match.
+                            Dim strPrevTraversedPath As String = grouptraversedpath
                             grouptraversedpath += "->" & TempGroupHolder
                             bolIsMember = GetUserMembershipFromDCgroups(TempGroupHolder, UserPath, grouptraversedpath)
                             If bolIsMember Then
                                 Exit For
                             Else
-                                grouptraversedpath = grouptraversedpath.Replace("->" & TempGroupHolder, "")
+                                grouptraversedpath = strPrevTraversedPath
                             End If
                         End If
                     End If
