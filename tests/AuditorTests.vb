@@ -209,6 +209,39 @@ Public Class AuditorTests
                      RunCompare("ComparisonTable", "strCompResultTableName", "tblCompare-FolderSecurity", dtSource, dtTarget, "[Host Name], [User Name], [Change Type]"))
     End Sub
 
+    ''' <summary>
+    ''' The audit search (power search on audit entries) with Failure and All chosen, for an account
+    ''' that has an inherited failure entry only: one row, labelled Failure, and no All row made
+    ''' from the failure rights.
+    ''' </summary>
+    <Fact>
+    Public Sub AuditSearchWritesAFailureEntryOnceAsFailure()
+        NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess
+        Dim objData As New DataHandler()
+        objData.GStr_Path = NewDataFolder()
+        objData.CheckDb("Power Search")
+        Dim objReports As New NTFSAuditorDataCom.BuiltinReports()
+        objReports.ErrorLogFileName = objData.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+        objReports.ReportName = "Audit"
+        objReports.BasicPermissions = New List(Of String) From {"Read", "Write"}
+        objReports.AdvancedPermissions = New List(Of String)
+        objReports.AuditReportInfoSelection = New NTFSSecurityManagementSuiteCommon.AuditInfoSelection With {.IsFailure = True, .IsAll = True, .InheritanceMode = 0}
+        GetType(NTFSAuditorDataCom.BuiltinReports).GetField("SearchResultTableName", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(objReports, "[tblFolders-AuditPowerSearch-Security]")
+
+        objReports.SearchAllItemsForAuditPrincipalPermissions(New Dictionary(Of String, String) From {{"S-1-1-0$Failure", "Write#"}}, New Dictionary(Of String, String), False, True, "S-1-1-0", "Everyone", "\\SRV\data\hr", "data", "hr", "SRV", "Folder", True)
+
+        Dim lstRows As New List(Of String)
+        Dim objConnection As Object = CreateObject("ADODB.Connection")
+        objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objData.DbName("Power Search"))
+        Dim objRecords As Object = objConnection.Execute("Select [User/Group Name], [Access Control Type], [Inherited] from [tblFolders-AuditPowerSearch-Security]")
+        Do Until objRecords.EOF
+            lstRows.Add(objRecords.Fields(0).Value & "|" & objRecords.Fields(1).Value & "|" & objRecords.Fields(2).Value)
+            objRecords.MoveNext()
+        Loop
+        objConnection.Close()
+        Assert.Equal(New List(Of String) From {"Everyone|Failure|Yes"}, lstRows)
+    End Sub
+
     <Fact>
     Public Sub CompareOfTwoFoldersKeepsTheTargetsRowsWhenTheSourceHasNone()
         Dim dtTarget As DataTable = CompareRows(9, {"DST", "data", "hr", "\\DST\data", "Everyone", "Read", "Allow", "No", "This folder only"})
