@@ -143,7 +143,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                             ' Next stays disabled until at least one node sits under the "dc" or
                             ' "shares" branch of the selected list.
                             cmdCancel.Enabled = tvwSelected.Nodes("dc").GetNodeCount(False) > 0
-                            frSelectAccounts.Visible = True
+                            frUserListServerSelection.Visible = True
                             frShareListServerSelection.Visible = False
                         Else
                             cmdCancel.Enabled = tvwSelected.Nodes("shares").GetNodeCount(False) > 0
@@ -378,8 +378,9 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
             _reportSelection.IncludefilesOwner = IIf(chkIncludefilesOwner.Checked, True, False)
 
             ' Each checked option appends ", " plus its columns; for example, SID and membership
-            ' on an empty list give ", [SID], [Member of]". CustomFields is not reset here, so the
-            ' text grows on every call.
+            ' on an empty list give ", [SID], [Member of]". CustomFields is restored afterwards, so
+            ' the text does not grow from call to call.
+            Dim strBaseFields As String = CustomFields
             If chkIncludeSID.Checked Then
                 CustomFields = CustomFields & ", "
                 CustomFields = CustomFields & "[SID]"
@@ -393,6 +394,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                 CustomFields = CustomFields & "[Member of]"
             End If
             _reportSelection.CustomFields = CustomFields
+            CustomFields = strBaseFields
             ' The form closes only with at least one folder; otherwise a message is shown and the
             ' wizard stays open.
             If intRowsSelected > 0 Then
