@@ -523,6 +523,7 @@ Partial Public Class frmBRWizardForPermission
     Private Sub OnFolderPathKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtFolderPath.KeyDown
         If e.KeyValue = System.Windows.Forms.Keys.Enter Then
             AddFolder(cmdAddFolder, New System.EventArgs())
+            e.SuppressKeyPress = True
         End If
     End Sub
 
@@ -605,7 +606,7 @@ Partial Public Class frmBRWizardForPermission
         If listItemObj.SubItems.Count > 1 Then
             listItemObj.SubItems(0).Text = item.SubItems(0).Text
         Else
-            listItemObj.SubItems.Insert(1, New ListViewItem.ListViewSubItem(Nothing, item.SubItems(0).Text))
+            listItemObj.SubItems.Insert(1, New ListViewItem.ListViewSubItem(Nothing, If(item.SubItems.Count > 1, item.SubItems(1).Text, "")))
         End If
 
     End Sub
