@@ -25,6 +25,7 @@ Partial Public Class frmBRWizardForPermission
         Try
 
             For Each TreeNodes As TreeNode In trvShareFolder.Nodes
+              Try
                 If TreeNodes IsNot Nothing And TreeNodes.ImageKey = "checked1" And Not (TreeNodes.Tag = "server" Or TreeNodes.Tag = "scanserver") Then
 
                     sNodeTag = TreeNodes.Tag
@@ -64,9 +65,12 @@ Partial Public Class frmBRWizardForPermission
                 ' Descends into every node, checked or not, so checked shares below unchecked
                 ' parents are still found.
                 Call SearchSharesSubNodes(TreeNodes, blnIsCanelled, blnCollect)
+              Catch ex As Exception
+                WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmBRWizardForPermission", "CollectSelectedShares")
+              End Try
             Next
         Catch ex As Exception
-            ' Any exception ends the walk of the remaining nodes. It is only logged, so the caller
+            ' An exception in one node skips only that node. It is only logged, so the caller
             ' sees no failure.
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmBRWizardForPermission", "CollectSelectedShares")
         End Try
@@ -122,7 +126,7 @@ Partial Public Class frmBRWizardForPermission
                     If TreeNodes IsNot Nothing Then
                         sNodeTag = String.Empty
                         sNodeTag = TreeNodes.Tag
-                        If blnCollect AndAlso (Not String.IsNullOrEmpty(sNodeTag)) Then
+                        If blnCollect AndAlso TreeNodes.ImageKey = "checked1" AndAlso (Not String.IsNullOrEmpty(sNodeTag)) Then
                             If sNodeTag.StartsWith("*$^&@") Then
                                 folderShare = New SharedFolderInfo
                                 folderShare.SharedFolderName = TreeNodes.Text
@@ -280,7 +284,7 @@ Partial Public Class frmBRWizardForPermission
 
                     ' The tag minus the marker prefix is passed on as the domain name, and the
                     ' parent's text as the path.
-                    sShareName = sNodeTag.Replace("*$^&@", "").Trim
+                    sShareName = ("" & sNodeTag).Replace("*$^&@", "").Trim
                     If Not blnIsCanelled AndAlso (Not String.IsNullOrEmpty(sNodeTag) AndAlso sNodeTag.StartsWith("*$^&@")) Then
                         AddUserIfAbsent(grdSelectedAccounts, TreeNodes.Text, sShareName, TreeNodes.Parent.Text)
 
