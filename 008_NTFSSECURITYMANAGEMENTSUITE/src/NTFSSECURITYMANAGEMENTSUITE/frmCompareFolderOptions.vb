@@ -40,7 +40,7 @@ Public Class frmCompareFolderOptions
 
             CompareonNlevel = False
             CompareUptoNlevel = False
-            CompareonNlevel = False
+            CompareLeafNodes = False
 
         ElseIf rdoCompareUpto.Checked Then
 
@@ -55,7 +55,7 @@ Public Class frmCompareFolderOptions
 
             CompareafterNlevel = False
             CompareonNlevel = False
-            CompareonNlevel = False
+            CompareLeafNodes = False
 
         ElseIf CompareOnlyOnRadio.Checked Then
 
