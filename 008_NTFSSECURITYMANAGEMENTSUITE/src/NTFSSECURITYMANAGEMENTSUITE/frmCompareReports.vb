@@ -386,6 +386,7 @@ Public Class frmCompareReports
                 FillDGridSQL(GObj_DataHandler.GGrid, strSelectedText, strDBName, rptCollector.GetGridHeader, False, blnOK)
             End If
 
+            ReportHelpers.LockWindowUpdate(0)
             ' The query and database name are kept so that Export and E-mail can rerun the report
             ' against the same data.
             ReportViewerSQLQuery = strSelectedText
@@ -427,6 +428,7 @@ Public Class frmCompareReports
                 FillDGridSQL(GObj_DataHandler.GGrid, strSelectedText, strDBName, rptCollector.GetGridHeader, False, blnOK)
             End If
 
+            ReportHelpers.LockWindowUpdate(0)
             ReportViewerSQLQuery = strSelectedText
             ReportDBName = strDBName
             txtStatus.Visible = False
