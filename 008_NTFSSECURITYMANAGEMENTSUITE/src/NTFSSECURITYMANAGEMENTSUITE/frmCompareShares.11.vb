@@ -45,7 +45,7 @@ Partial Public Class frmCompareShares
         ' The same "Add new profile" text appears under two roots; the Tag tells the share-profile
         ' root from the file-server-profile root.
         If nodeCheck.Text = "Add new profile" And nodeCheck.Tag = "Share" Then
-            Dim frmShareProfileEdit As New NTFSSuiteDomainScanner.frmShareProfile
+            Dim frmShareProfileEdit As NTFSSuiteDomainScanner.frmShareProfile
             Dim objNTFSSuiteSettings As NTFSSuiteDomainScanner.ShareProfileInfo
 
             ResetPreviousItems(objNTFSSuiteSettings)
@@ -58,6 +58,7 @@ Partial Public Class frmCompareShares
                 ' leaves it untouched.
                 LoadSavedShareProfiles(Me.ReportTree, True)
             End If
+            frmShareProfileEdit.Dispose()
             ' Returning here keeps the "Add new profile" entry from becoming the selected node or
             ' changing the OK button.
             Exit Sub
@@ -95,7 +96,7 @@ Partial Public Class frmCompareShares
             ' placeholders are removed before enumeration so only real shares remain. Once shares
             ' are loaded the first child is no longer the placeholder, so the lookup runs once per
             ' server.
-            If nodeCheck.Tag = "server" And nodeCheck.FirstNode.Tag = "#SHARE#" Then
+            If nodeCheck.Tag = "server" AndAlso nodeCheck.FirstNode IsNot Nothing AndAlso nodeCheck.FirstNode.Tag = "#SHARE#" Then
                 If nodeCheck.Nodes.ContainsKey("#SHARE#") Then
                     nodeCheck.Nodes.Item("#SHARE#").Remove()
                 End If
@@ -114,7 +115,7 @@ Partial Public Class frmCompareShares
                 My.Forms.MainForm.msg.Text = ""
             End If
 
-            If nodeCheck.Tag = "scanserver" And nodeCheck.FirstNode.Tag = "#USER_NAME#" Then
+            If nodeCheck.Tag = "scanserver" AndAlso nodeCheck.FirstNode IsNot Nothing AndAlso nodeCheck.FirstNode.Tag = "#USER_NAME#" Then
                 If nodeCheck.Nodes.ContainsKey("#SHARE#") Then
                     nodeCheck.Nodes.Item("#SHARE#").Remove()
                 End If
@@ -366,6 +367,10 @@ Partial Public Class frmCompareShares
             ' OK reflects whether the tree just shown contains a share node.
             Me.cmdOK.Enabled = Me.HasSharesNode(ReportTree)
         Catch ex As Exception
+            WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmEnterpriseWithShare", "btnScanProfiles_Click")
+            Me.EnterprisePanel.Visible = True
+            Me.TreePanel.Visible = False
+            Me.cmdOK.Enabled = False
         End Try
     End Sub
     Private Sub ReloadScanProfileComputers()
@@ -421,7 +426,7 @@ Partial Public Class frmCompareShares
     End Sub
     Private Sub ValidateServersSelection()
         Try
-            If FilterCheck.Checked = False And SelectAllCheck.Checked = False Then
+            If FilterCheck.Checked = False And RecurseCheck.Checked = False And SelectAllCheck.Checked = False Then
                 Dim result As MsgBoxResult
                 result = MsgBox("Select at least one option. By default, the 'Servers' option will be enabled under Active Directory Services option.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
                 If result = vbOK Then
