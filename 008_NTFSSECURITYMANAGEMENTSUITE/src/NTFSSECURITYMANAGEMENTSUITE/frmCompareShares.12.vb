@@ -11,9 +11,8 @@ Partial Public Class frmCompareShares
 
         objNode = e.Node
 
-        ' With this in effect, a failing statement does not end the handler. For example, reading
-        ' FirstNode.Tag on a node with no children fails and execution carries on with the next
-        ' statement.
+        ' With this in effect, a failing statement does not end the handler; execution carries on
+        ' with the next statement.
         On Error Resume Next
 
 
@@ -56,7 +55,7 @@ Partial Public Class frmCompareShares
             ' A first child tagged "#SHARE#" means this server's shares are not loaded yet.
             ' Removing the placeholders before loading means later clicks no longer match, so the
             ' load runs once per node.
-            If objNode.Tag = "server" And objNode.FirstNode.Tag = "#SHARE#" Then
+            If objNode.Tag = "server" AndAlso objNode.Nodes.Count > 0 AndAlso objNode.FirstNode.Tag = "#SHARE#" Then
                 If objNode.Nodes.ContainsKey("#SHARE#") Then objNode.Nodes.Item("#SHARE#").Remove()
                 If objNode.Nodes.ContainsKey("#USER_NAME#") Then objNode.Nodes.Item("#USER_NAME#").Remove()
                 My.Forms.MainForm.msg.Text = "Searching shares inWorkstations '" & objNode.Text & "' ..."
@@ -68,7 +67,7 @@ Partial Public Class frmCompareShares
                 My.Forms.MainForm.msg.Text = ""
             End If
 
-            If objNode.Tag = "scanserver" And objNode.FirstNode.Tag = "#USER_NAME#" Then
+            If objNode.Tag = "scanserver" AndAlso objNode.Nodes.Count > 0 AndAlso objNode.FirstNode.Tag = "#USER_NAME#" Then
                 If objNode.Nodes.ContainsKey("#SHARE#") Then objNode.Nodes.Item("#SHARE#").Remove()
                 If objNode.Nodes.ContainsKey("#USER_NAME#") Then objNode.Nodes.Item("#USER_NAME#").Remove()
                 My.Forms.MainForm.msg.Text = "Searching shares inWorkstations '" & objNode.Text & "' ..."
