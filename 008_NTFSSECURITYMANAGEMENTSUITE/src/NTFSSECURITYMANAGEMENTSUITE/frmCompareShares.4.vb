@@ -122,6 +122,7 @@ Partial Public Class frmCompareShares
                         Else
                             NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(tempRecordSet)
                         End If
+                        tempRecordSet = Nothing
 
                     End If
 
@@ -137,6 +138,20 @@ Partial Public Class frmCompareShares
 
         Catch ex As Exception
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmEnterpriseWithShare", "AddHostsForDomainReportsInDB")
+            If tempRecordSet IsNot Nothing Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    Call NtfsSecurityReports.ReportHelpers.CloseRecordset(tempRecordSet, True)
+                Else
+                    NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(tempRecordSet)
+                End If
+            End If
+            If isConnected Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    NtfsSecurityReports.ReportHelpers.CloseConnection(tempDb)
+                Else
+                    NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(tempDb)
+                End If
+            End If
         End Try
 
 
@@ -216,6 +231,7 @@ Partial Public Class frmCompareShares
                         Else
                             NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(tempRecordSet)
                         End If
+                        tempRecordSet = Nothing
 
 
                     End If
@@ -230,6 +246,20 @@ Partial Public Class frmCompareShares
 
         Catch ex As Exception
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmEnterpriseWithShare", "AddHostsForServerReportsInDB")
+            If tempRecordSet IsNot Nothing Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    Call NtfsSecurityReports.ReportHelpers.CloseRecordset(tempRecordSet, True)
+                Else
+                    NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(tempRecordSet)
+                End If
+            End If
+            If isConnected Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    NtfsSecurityReports.ReportHelpers.CloseConnection(tempDb)
+                Else
+                    NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(tempDb)
+                End If
+            End If
         End Try
 
 
