@@ -15,6 +15,7 @@ Partial Public Class frmCompareShares
     '--------------------
 
     '---For Folder Enumeration---
+    Private _folderListingFailed As Boolean
     '-----------------------
 
     Private Sub OnTreeNodeSelected(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs)
@@ -46,7 +47,7 @@ Partial Public Class frmCompareShares
         End If
         '--------------------
         '---Populate Servers---
-        If _currentNode.FirstNode.ImageKey = "torch" Then
+        If Not _currentNode.FirstNode Is Nothing AndAlso _currentNode.FirstNode.ImageKey = "torch" Then
 
             My.Forms.MainForm.msg.Text = "Searching servers in '" & _currentNode.Text & "' domain..."
             ' The flag only picks the icon and checked state of the added computers: "unchecked"
@@ -68,7 +69,7 @@ Partial Public Class frmCompareShares
             End If
         End If
         '---Populating Shares
-        If _currentNode.ImageKey = "ShareList" And _currentNode.FirstNode.Tag = "#FOLDER#" Then
+        If _currentNode.ImageKey = "ShareList" AndAlso _currentNode.FirstNode.Tag = "#FOLDER#" Then
             If _currentNode.Nodes.ContainsKey("#FOLDER#") = True Then
                 _currentNode.Nodes.Item("#FOLDER#").Remove()
             End If
@@ -98,12 +99,13 @@ Partial Public Class frmCompareShares
                 ' AddFileNodes, so Name, not Text, is the path to enumerate.
                 _currentFolderName = _currentNode.Name
                 _lastPath = _currentFolderName
+                _folderListingFailed = False
                 ShowEnumerationDialog()
                 If IsDirectoryEnumerated Then
                     _currentNode.ImageKey = "Openfolder"
                     _currentNode.SelectedImageKey = "Openfolder"
                 End If
-                _currentNode.Nodes.Item("#FOLDER#").Remove()
+                If Not _folderListingFailed Then _currentNode.Nodes.Item("#FOLDER#").Remove()
             Else
                 _currentNode.ImageKey = "Openfolder"
                 _currentNode.SelectedImageKey = "Openfolder"
@@ -245,7 +247,7 @@ Partial Public Class frmCompareShares
         ' "server" node passes whatever its image.
         If nNodeToCheck.Tag = "server" Or nNodeToCheck.Tag = "scanserver" And nNodeToCheck.ImageKey = "checked1" Then
 
-            If nNodeToCheck.Tag = "server" And nNodeToCheck.FirstNode.Tag = "#SHARE#" Then
+            If nNodeToCheck.Tag = "server" AndAlso Not nNodeToCheck.FirstNode Is Nothing AndAlso nNodeToCheck.FirstNode.Tag = "#SHARE#" Then
                 If nNodeToCheck.Nodes.ContainsKey("#SHARE#") = True Then
                     nNodeToCheck.Nodes.Item("#SHARE#").Remove()
                 End If
@@ -258,7 +260,7 @@ Partial Public Class frmCompareShares
                 Application.DoEvents()
                 My.Forms.MainForm.msg.Text = ""
             End If
-            If nNodeToCheck.Tag = "scanserver" And nNodeToCheck.FirstNode.Tag = "#USER_NAME#" Then
+            If nNodeToCheck.Tag = "scanserver" AndAlso Not nNodeToCheck.FirstNode Is Nothing AndAlso nNodeToCheck.FirstNode.Tag = "#USER_NAME#" Then
                 If nNodeToCheck.Nodes.ContainsKey("#SHARE#") = True Then
                     nNodeToCheck.Nodes.Item("#SHARE#").Remove()
                 End If
@@ -436,6 +438,8 @@ Partial Public Class frmCompareShares
             AddFileNodes(_currentFolderName, _currentNode)
         Catch ex As Exception
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmEnterpriseWithShare", "GetFolders")
+            tvwEnterprise.EndUpdate()
+            _folderListingFailed = True
         End Try
     End Sub
     '----------------------------------
@@ -476,6 +480,7 @@ Partial Public Class frmCompareShares
             End If
         Catch ex As Exception
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmEnterpriseWithShare", "GetFiles")
+            tvwEnterprise.EndUpdate()
         End Try
     End Sub
     '----------------
