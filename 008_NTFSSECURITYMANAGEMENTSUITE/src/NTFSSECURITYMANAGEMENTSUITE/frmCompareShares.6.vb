@@ -88,6 +88,7 @@ Partial Public Class frmCompareShares
                                         nKey = "D" & pRs_cn("Domain Name").value & "\" & pRs_cn("Host Name").value
                                         ' Find returns an empty array when no node has this key;
                                         ' indexing it then raises an error that is skipped.
+                                        tvn = Nothing
                                         tvn = tvwTarget.Nodes.Find(nKey, True)(0)
                                         If tvn Is Nothing Then
                                             Call ExpandNodeByText(pRs_cn("Domain Name").value, False)
@@ -118,9 +119,17 @@ Partial Public Class frmCompareShares
                         Loop
                     End If
                 End If
-                CloseRecordset(pRs_STab, True)
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    CloseRecordset(pRs_STab, True)
+                Else
+                    CloseRecordsetEx(pRs_STab)
+                End If
             End If
-            Call CloseConnection(pCn)
+            If ADConnectionManager.BackEndDatabase = 0 Then
+                Call CloseConnection(pCn)
+            Else
+                Call CloseDBConnectionEx(pCn)
+            End If
         End If
         Call LockWindowUpdate(0)
         Cursor.Current = System.Windows.Forms.Cursors.Default
