@@ -80,6 +80,7 @@ Partial Public Class frmCompareShares
                         Else
                             ReportHelpers.CloseRecordsetEx(objRs)
                         End If
+                        blnRsOpened = False
                     End If
                 Next
                 If ADConnectionManager.BackEndDatabase = 0 Then
@@ -87,12 +88,27 @@ Partial Public Class frmCompareShares
                 Else
                     ReportHelpers.CloseDBConnectionEx(objConn)
                 End If
+                blnConnected = False
                 ' Runs once after the loop, so it receives only the last report name read. With an
                 ' empty report tree that name is String.Empty.
                 ReportHelpers.SaveReportHostInputOption(strReportName, vbNullString, True, NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork, vbNullString, vbNullString)
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmEnterpriseWithShare", "AddHostsForPermissionsReportsInDB")
+            If blnRsOpened Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    ReportHelpers.CloseRecordset(objRs, True)
+                Else
+                    ReportHelpers.CloseRecordsetEx(objRs)
+                End If
+            End If
+            If blnConnected Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    ReportHelpers.CloseConnection(objConn)
+                Else
+                    ReportHelpers.CloseDBConnectionEx(objConn)
+                End If
+            End If
         End Try
     End Sub
 
@@ -147,6 +163,7 @@ Partial Public Class frmCompareShares
                         Else
                             ReportHelpers.CloseRecordsetEx(objRs)
                         End If
+                        blnRsOpened = False
                     End If
                 Next
                 If ADConnectionManager.BackEndDatabase = 0 Then
@@ -154,9 +171,24 @@ Partial Public Class frmCompareShares
                 Else
                     ReportHelpers.CloseDBConnectionEx(objConn)
                 End If
+                blnConnected = False
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmEnterpriseWithShare", "AddHostsForPermissionsReportsInDB_ScanProfile")
+            If blnRsOpened Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    ReportHelpers.CloseRecordset(objRs, True)
+                Else
+                    ReportHelpers.CloseRecordsetEx(objRs)
+                End If
+            End If
+            If blnConnected Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    ReportHelpers.CloseConnection(objConn)
+                Else
+                    ReportHelpers.CloseDBConnectionEx(objConn)
+                End If
+            End If
         End Try
     End Sub
 
@@ -275,18 +307,34 @@ L1:
                     Else
                         ReportHelpers.CloseRecordsetEx(objRs)
                     End If
+                    blnRsOpened = False
                 End If
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     ReportHelpers.CloseConnection(objConn)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objConn)
                 End If
+                blnConnected = False
                 ' This runs even when the recordset failed to open, after the delete has already
                 ' cleared the rows.
                 ReportHelpers.SavePermissionReportHostInputOption(strReportName, NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork, vbNullString, vbNullString, 0, gobjReportInfo.IsSearchReport, gobjReportInfo.TempReportName)
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmEnterpriseWithShare", "AddServerForPermissreportindb_interactive")
+            If blnRsOpened Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    ReportHelpers.CloseRecordset(objRs, True)
+                Else
+                    ReportHelpers.CloseRecordsetEx(objRs)
+                End If
+            End If
+            If blnConnected Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    ReportHelpers.CloseConnection(objConn)
+                Else
+                    ReportHelpers.CloseDBConnectionEx(objConn)
+                End If
+            End If
         End Try
     End Sub
 
