@@ -104,6 +104,20 @@ Partial Public Class frmCompareShares
             ' Errors are logged and swallowed, so a caller cannot tell whether the hosts were
             ' saved.
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmEnterpriseWithShare", "AddHostsForPermissionsReportsInDB_InteractiveScanProfile")
+            If ors IsNot Nothing Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    CloseRecordset(ors, True)
+                Else
+                    CloseRecordsetEx(ors)
+                End If
+            End If
+            If objcon IsNot Nothing Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    CloseConnection(objcon)
+                Else
+                    CloseDBConnectionEx(objcon)
+                End If
+            End If
         End Try
     End Sub
 
@@ -345,9 +359,9 @@ ErrHandler:
                     While Not objNode Is Nothing
                         objSubChildNode = objNode.FirstNode
                         ' A "torch" first child means the domain's computers are not loaded yet,
-                        ' so there is nothing to scan. A domain node with no child makes FirstNode
-                        ' Nothing and jumps to ErrHandler.
-                        If objSubChildNode.ImageKey <> "torch" Then
+                        ' so there is nothing to scan. A domain node with no child has nothing to
+                        ' scan either.
+                        If objSubChildNode IsNot Nothing AndAlso objSubChildNode.ImageKey <> "torch" Then
                             While Not objSubChildNode Is Nothing
                                 blnChildChecked = False
                                 If objTreeview.CheckBoxes Then
@@ -374,7 +388,7 @@ ErrHandler:
                             strcatdomain = objNode.Text
                             ' Loads the computers in place of the placeholder before SetChildNodes
                             ' checks them. Otherwise only the placeholder would be checked.
-                            If objNode.FirstNode.ImageKey = "torch" Then
+                            If objNode.FirstNode IsNot Nothing AndAlso objNode.FirstNode.ImageKey = "torch" Then
                                 FillTreeWithComputersEX(tvwEnterprise, objNode, False, "greencomputer", "", True)
                             End If
                             SetChildNodes(objNode, True)
