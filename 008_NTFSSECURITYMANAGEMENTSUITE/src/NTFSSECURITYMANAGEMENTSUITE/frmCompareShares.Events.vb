@@ -83,7 +83,7 @@ Partial Public Class frmCompareShares
                     Me.tvwApplyToReports.Nodes.Add(reportKey, reportText)
                 Else
                     ' Without a "|", the whole name is used as the node text and no key is given.
-                    Me.tvwApplyToReports.Nodes.Add(gobjReportInfo.ReportName)
+                    Me.tvwApplyToReports.Nodes.Add(gobjReportInfo.ReportName, gobjReportInfo.ReportName)
                 End If
             End If
 
@@ -99,7 +99,7 @@ Partial Public Class frmCompareShares
                 End If
 
                 ' This runs before the branches below that pass tvwSelected as their host source.
-                RebuildSelectedTree(tvwEnterprise, gobjReportInfo.IsStandardReport)
+                RebuildSelectedTree(IIf(SelectedButtonIndex = 0, tvwEnterprise, ReportTree), gobjReportInfo.IsStandardReport)
             End If
 
 
@@ -206,13 +206,12 @@ Partial Public Class frmCompareShares
                                     End If
                                     If gobjReportInfo.IsPermissionsReport Then
                                         lastNodeName = String.Empty
-                                        ' Only the Name of the last target node survives this
-                                        ' loop, and that is the report the option is saved
-                                        ' against.
+                                        ' The option is saved against the Name of each target
+                                        ' node in turn.
                                         For nodeIndex = 0 To Me.tvwApplyToReports.Nodes.Count() - 1
                                             lastNodeName = tvwApplyToReports.Nodes(nodeIndex).Name
+                                            ReportHelpers.SaveReportHostInputOption(lastNodeName, Nothing, True, _currentProfile, profileName, profileType)
                                         Next
-                                        ReportHelpers.SaveReportHostInputOption(lastNodeName, Nothing, True, _currentProfile, profileName, profileType)
                                     End If
                                 End If
                             End If
