@@ -451,7 +451,7 @@ Public Class frmCompareWizard
                         mobjRSInfo.CompareExportFile = ExportFileTextBox.Text
                         ' In export mode only the baseline folder goes into the list. The export
                         ' file path is stored as both CompareShareName and CompareExportFile.
-                        mobjRSInfo.BaseShareName = txtFolderPath.Text
+                        mobjRSInfo.BaseShareName = mstrComparerUnc
                         mobjRSInfo.CompareShareName = ExportFileTextBox.Text
                         objListView.Items.Add(mobjRSInfo.BaseShareName)
                     End If
@@ -1277,12 +1277,11 @@ ErrorHandler_Err:
     End Sub
 
     ''' <summary>
-    ''' Asc and Chr go through the ANSI code page, so a character that page cannot represent comes
-    ''' back as a question mark. A NUL key is swallowed.
+    ''' The typed character is passed through as its Unicode value. A NUL key is swallowed.
     ''' </summary>
     Private Sub txtFolderPath_KeyPress(ByVal eventSender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtFolderPath.KeyPress
         Dim KeyAscii As Short = Asc(e.KeyChar)
-        e.KeyChar = Chr(KeyAscii)
+        e.KeyChar = ChrW(AscW(e.KeyChar))
         If KeyAscii = 0 Then
             e.Handled = True
         End If
@@ -1291,14 +1290,14 @@ ErrorHandler_Err:
 
     Private Sub txtBase_KeyPress(ByVal eventSender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtBase.KeyPress
         Dim KeyAscii As Short = Asc(e.KeyChar)
-        e.KeyChar = Chr(KeyAscii)
+        e.KeyChar = ChrW(AscW(e.KeyChar))
         If KeyAscii = 0 Then
             e.Handled = True
         End If
     End Sub
     Private Sub CompareTextBox_KeyPress(ByVal eventSender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles CompareTextBox.KeyPress
         Dim KeyAscii As Short = Asc(e.KeyChar)
-        e.KeyChar = Chr(KeyAscii)
+        e.KeyChar = ChrW(AscW(e.KeyChar))
         If KeyAscii = 0 Then
             e.Handled = True
         End If
