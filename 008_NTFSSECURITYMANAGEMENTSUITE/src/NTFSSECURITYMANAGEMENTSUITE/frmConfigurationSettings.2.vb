@@ -239,7 +239,7 @@ Partial Class frmConfigurationSettings
         Dim strProfileName As String
         strProfileName = String.Empty
         Dim strWizard As String = String.Empty
-        Dim objService As System.ServiceProcess.ServiceController
+        Dim objService As System.ServiceProcess.ServiceController = Nothing
         Try
             ' Snapshot the stored backend and creation mode before the controls are filled in. The
             ' OK handler compares against these to decide on a service restart.
@@ -323,9 +323,12 @@ Partial Class frmConfigurationSettings
                 WorkstationsCheckBox.Checked = ADConnectionManager.IsADWorkstations
             End If
             ' This runs after the storage and auth radios are set, so the SQL node's AfterSelect
-            ' handler sees the loaded choice. It also replaces the selection made from
-            ' ToSelectNodeTag above.
+            ' handler sees the loaded choice. A page requested through ToSelectNodeTag is
+            ' selected again afterwards.
             trvSettings.SelectedNode = trvSettings.Nodes(0).Nodes(SQL_NODE)
+            If Not String.IsNullOrEmpty(ToSelectNodeTag) Then
+                trvSettings.SelectedNode = trvSettings.Nodes(0).Nodes(ToSelectNodeTag)
+            End If
             If ADConnectionManager.DisplayModules = 0 Then
                 ShowAllModulesRadio.Checked = True
             Else
@@ -344,6 +347,10 @@ Partial Class frmConfigurationSettings
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "frmConfigurationSettings_Load")
+        Finally
+            If objService IsNot Nothing Then
+                objService.Dispose()
+            End If
         End Try
     End Sub
 
