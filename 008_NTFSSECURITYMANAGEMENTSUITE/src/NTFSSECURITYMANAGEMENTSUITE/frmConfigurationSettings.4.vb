@@ -415,7 +415,7 @@ Partial Public Class frmConfigurationSettings
     End Sub
 
     Private Sub HandleProfileAddOrEdit(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpButton.Click
-        Dim frmDialog As frmNewUserProfile
+        Dim frmDialog As frmNewUserProfile = Nothing
         Dim strFilePath As String = String.Empty
         Try
             If trvSettings.SelectedNode.Tag = PROFILE_NODE Then
@@ -452,6 +452,8 @@ Partial Public Class frmConfigurationSettings
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "AddProfile_Click")
+        Finally
+            If frmDialog IsNot Nothing Then frmDialog.Dispose()
         End Try
     End Sub
 
