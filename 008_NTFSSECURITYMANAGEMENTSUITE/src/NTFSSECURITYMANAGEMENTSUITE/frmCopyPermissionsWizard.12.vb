@@ -627,12 +627,14 @@ Partial Public Class FrmCopyPermissionsWizard
 
                     itmX = Nothing
 
-                    ' The SID history entry is added only when both flags are non-empty, so
-                    ' LstViewSIDHistory can hold fewer items than LstViewUsers.
+                    ' The SID history entry holds the flags only when both are non-empty; otherwise
+                    ' an empty entry is added, so LstViewSIDHistory stays the same length as LstViewUsers.
                     If Not String.IsNullOrEmpty(IFlg) = True And Not String.IsNullOrEmpty(PFlg) = True Then
                         Dim itmY As Windows.Forms.ListViewItem = LstViewSIDHistory.Items.Add(IFlg)
                         itmY.SubItems.Add(PFlg)
                         itmY = Nothing
+                    Else
+                        LstViewSIDHistory.Items.Add(String.Empty).SubItems.Add(String.Empty)
                     End If
 
                     ' One SID is added for every row, which keeps lstViewSIDs the same length as
