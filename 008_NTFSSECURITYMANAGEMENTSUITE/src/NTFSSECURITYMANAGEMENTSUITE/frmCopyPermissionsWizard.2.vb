@@ -338,6 +338,9 @@ Partial Public Class FrmCopyPermissionsWizard
             gofront()
         Catch excp As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmCopyPermissionWizard", "save search")
+            Cursor.Current = Cursors.Default
+            DeselectAllButton.Enabled = True
+            MsgBox("Unable to save the search." & vbCrLf & vbCrLf & excp.Message, MsgBoxStyle.Exclamation, gStr_MsgCap)
         End Try
     End Sub
 
@@ -464,7 +467,7 @@ FuncError:
         End If
 
         'matching both path object.
-        If String.Equals(McomputeTarget, Me.SourceGrid.SelectedRows(0).Cells(1).Value, StringComparison.InvariantCultureIgnoreCase) Then
+        If Me.SourceGrid.SelectedRows.Count > 0 AndAlso String.Equals(McomputeTarget, Me.SourceGrid.SelectedRows(0).Cells(1).Value, StringComparison.InvariantCultureIgnoreCase) Then
             MsgBox("The specified share/folder UNC path is same as the source share/folder UNC path.", MsgBoxStyle.Exclamation, gStr_MsgCap)
             Exit Sub
         End If
