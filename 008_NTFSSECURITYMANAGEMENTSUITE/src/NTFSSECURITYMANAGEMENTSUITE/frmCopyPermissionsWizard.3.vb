@@ -576,7 +576,7 @@ Partial Public Class FrmCopyPermissionsWizard
     End Sub
 
     Private Sub UpdateRemoveButtonState()
-        If TargetGrid.Rows.Count <> 0 Then
+        If TargetGrid.Rows.Count > 1 Then
             CancelButton.Enabled = True
         Else
             CancelButton.Enabled = False
