@@ -226,6 +226,26 @@ Partial Public Class FrmCopyPermissionsWizard
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmCopyPermissionWizard", "SaveSelectedApplyRules")
+            Try
+                If PMRecordset IsNot Nothing Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                        ReportHelpers.CloseRecordset(PMRecordset, True)
+                    Else
+                        ReportHelpers.CloseRecordsetEx(PMRecordset)
+                    End If
+                End If
+            Catch
+            End Try
+            Try
+                If PMConnection IsNot Nothing Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                        ReportHelpers.CloseConnection(PMConnection)
+                    Else
+                        ReportHelpers.CloseDBConnectionEx(PMConnection)
+                    End If
+                End If
+            Catch
+            End Try
         End Try
     End Sub
 
