@@ -255,7 +255,7 @@ Partial Public Class frmDACWizardForPermission
                     strCurrentShare = otrv.Tag
                     ' The prefix is removed before the check below confirms it was present.
                     ' actualuser is passed on only when the tag starts with it.
-                    actualuser = strCurrentShare.Replace("*$^&@", "").Trim()
+                    actualuser = If(strCurrentShare, String.Empty).Replace("*$^&@", "").Trim()
                     If Not blnIsCanelled AndAlso Not String.IsNullOrEmpty(strCurrentShare) AndAlso strCurrentShare.StartsWith("*$^&@") Then
                         AddUserToGrid(FolderGrid, otrv.Text, actualuser, otrv.Parent.Text)
                     End If
