@@ -185,7 +185,7 @@ Partial Public Class frmDACWizardForPermission
                             If Not Directory.Exists(strUserName) And Not File.Exists(strUserName) Then
                                 MsgBox("Unable to access " + Chr(34) + strUserName + Chr(34), MsgBoxStyle.Exclamation, GStr_MsgCap) : Continue For
                             End If
-                            Call AddSharedFolderRow(objListView, objDomain.SharePath, _sharedFoldersCollection, objDomain.DomainName)
+                            Call AddSharedFolderRow(objListView, strUserName, _sharedFoldersCollection, objDomain.DomainName)
                         End If
                     End If
                 Next
@@ -240,11 +240,12 @@ Partial Public Class frmDACWizardForPermission
         Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
         '*** If SPACE or ENTER pressed then validate the existing node
         If KeyAscii = 13 Or KeyAscii = 32 Then
+            Dim blnIsSpace As Boolean = (KeyAscii = 32)
             KeyAscii = 0
             _isArrowKeyNavigation = False
-            ' Space or Enter replays a click on the selected node. The flag is cleared first so
+            ' Space replays a click on the selected node. The flag is cleared first so
             ' the click handler does not exit early.
-            Call OnTreeNodeMouseClick(tvwDomServers, New System.Windows.Forms.TreeNodeMouseClickEventArgs(tvwDomServers.SelectedNode, System.Windows.Forms.MouseButtons.None, 0, 0, 0))
+            If blnIsSpace Then Call OnTreeNodeMouseClick(tvwDomServers, New System.Windows.Forms.TreeNodeMouseClickEventArgs(tvwDomServers.SelectedNode, System.Windows.Forms.MouseButtons.None, 0, 0, 0))
         End If
         ' A key code set to 0 marks the key press as handled, so the control does not also act on
         ' Space or Enter.
@@ -275,6 +276,7 @@ Partial Public Class frmDACWizardForPermission
         '*** mouse click procedure should not process validation,
         '*** and the keydown and keyup events should fire instead
         If _isArrowKeyNavigation Then _isArrowKeyNavigation = False : Exit Sub
+        If eventArgs.Button <> System.Windows.Forms.MouseButtons.None AndAlso tvwDomServers.HitTest(eventArgs.Location).Location <> System.Windows.Forms.TreeViewHitTestLocations.StateImage Then Exit Sub
 
         '*** Temporarily expand and collapse checked nodes to remove flicker
         If SelNode.Checked And Not SelNode.IsExpanded Then
