@@ -147,6 +147,9 @@ Partial Public Class frmDACWizardForPermission
         Dim objtempString As String
 
         Me.Refresh()
+        objObjectOptions = New NTFSAuditorManager.Reports
+        objObjectOptions.GObj_DataHandler = NtfsSecurityReports.StartupModule.GObj_DataHandler
+        NtfsSecurityReports.StartupModule.GObj_DataHandler.GStr_Tab = "Reports-" & _reportSelection.ReportKey
         ' This is a fresh start: counters at zero and every array holding one empty slot, so the
         ' lists are never Nothing even if nothing is picked.
         _domainCount = 0
@@ -195,6 +198,10 @@ Partial Public Class frmDACWizardForPermission
                         strallDomainMachines = NTFSSecurityManagementSuiteCommon.ADConnectionManager.DomainMachines
                         ' For these reports the machines are fetched but not added as servers.
                         If Not (_reportSelection.ReportKey = "Report2" Or _reportSelection.ReportKey = "Report3" Or _reportSelection.ReportKey = "Report5" Or _reportSelection.ReportKey = "Report6" Or _reportSelection.ReportKey = "Report7") Then
+                            _domainCount = _domainCount + 1
+                            ReDim Preserve strDomainList(_domainCount)
+                            ReDim Preserve strDomainUname(_domainCount)
+                            ReDim Preserve strDomainPSwd(_domainCount)
                             For Each objtempString1 In strallDomainMachines.Keys
                                 _serverCount = _serverCount + 1
                                 ReDim Preserve strServer(_serverCount)
@@ -232,8 +239,6 @@ Partial Public Class frmDACWizardForPermission
                 Loop
             End If
             tvnNode = tvnNode.NextNode
-            ' This advances once for every top-level node, whether or not the node was checked.
-            _domainCount = _domainCount + 1
         Loop
 
         ' The grouplist value is the only lookup key here; unlike the grid path, there is no retry
@@ -257,7 +262,7 @@ Partial Public Class frmDACWizardForPermission
             Next
         End If
         ' The two branches differ only in GroupsRequired.
-        If strServerParts(cntr) <> "" Then
+        If strServerParts IsNot Nothing AndAlso strServerParts(cntr) <> "" Then
             _reportSelection.DomainCounter = CStr(_domainCount)
             _reportSelection.ServerCounter = CStr(_serverCount)
             _reportSelection.GroupsRequired = True
