@@ -234,7 +234,7 @@ Partial Public Class frmDACWizardForPermission
     Private Sub UpdateCancelEnabled(sender As Object, e As EventArgs) Handles CmbSharePermission.SelectedIndexChanged
         If RadioOptionOne.Checked = True Then
             If CmbSharePermission.Items.Count > 0 Then
-                If CmbSharePermission.SelectedItem.ToString() <> "--Select a Profile--" And CmbSharePermission.SelectedItem.ToString() <> "" Then
+                If CmbSharePermission.SelectedItem IsNot Nothing AndAlso CmbSharePermission.SelectedItem.ToString() <> "--Select a Profile--" AndAlso CmbSharePermission.SelectedItem.ToString() <> "" Then
                     cmdCancel.Enabled = True
                 Else
                     cmdCancel.Enabled = False
