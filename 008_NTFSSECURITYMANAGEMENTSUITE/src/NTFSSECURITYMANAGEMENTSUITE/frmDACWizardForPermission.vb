@@ -241,9 +241,9 @@ Partial Public Class frmDACWizardForPermission
             ToolBarSave.Visible = False
         End If
         Cursor.Current = Cursors.Default
-        ' The placeholder link row counts as a row. Just after InitializeFolderGrid adds it, this
-        ' is True even though no folder has been added.
-        _cmdEditSecurity.Enabled = FolderGrid.Rows.Count > 0
+        ' The placeholder link row counts as a row, so the button is enabled only when at least
+        ' one folder row follows it.
+        _cmdEditSecurity.Enabled = FolderGrid.Rows.Count > 1
     End Sub
 
 #End Region
