@@ -117,6 +117,7 @@ Partial Public Class frmDACWizardForPermission
 
 
         If ConObj Then
+            Try
             If ADConnectionManager.BackEndDatabase = 0 Then
                 rst = CreateObject("ADODB.Recordset")
                 NtfsSecurityReports.ReportHelpers.OpenRecordSet(rst, "select * from tblReportConfig", con, NtfsSecurityReports.ReportHelpers.CursorTypes.adOpenDynamic, NtfsSecurityReports.ReportHelpers.LockTypes.adLockPessimistic)
@@ -209,6 +210,7 @@ Partial Public Class frmDACWizardForPermission
                     End If
                 Next iCounter
             End If
+            Finally
             ' The close calls must match the back end that opened the connection.
             If ADConnectionManager.BackEndDatabase = 0 Then
                 NtfsSecurityReports.ReportHelpers.CloseRecordset(rst, True)
@@ -220,6 +222,7 @@ Partial Public Class frmDACWizardForPermission
                     NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(con)
                 End If
             End If
+            End Try
         End If
     End Sub
 
@@ -322,7 +325,7 @@ Partial Public Class frmDACWizardForPermission
                         varUserList = New Object
                         NtfsSecurityReports.ReportHelpers.GetComputerListForScanProfile(ReportComboBox.SelectedItem.ToString, varDoms(x), varCList, varUserList)
                         Dim y As Integer
-                        For y = 0 To varCList - 1
+                        For y = 0 To varUserList - 1
                             iServerCounter = iServerCounter + 1
                             ReDim Preserve varServer(iServerCounter)
                             ReDim Preserve varServerUserName(iServerCounter)
