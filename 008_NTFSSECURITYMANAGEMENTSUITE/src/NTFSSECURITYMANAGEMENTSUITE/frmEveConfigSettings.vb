@@ -134,6 +134,11 @@ Public Class frmEveConfigSettings
                 Exit Sub
             End If
 
+            If chnCon IsNot Nothing Then
+                chnCon.Close()
+                chnCon.Dispose()
+            End If
+
         Else
 
             'Check the tables in the Access backend
@@ -176,7 +181,7 @@ Public Class frmEveConfigSettings
 
             If _CurrentlyFiredButtonName.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
-                _IsSettingsModified = _CurrentlyFiredButtonName._IsSettingsModified
+                _IsSettingsModified = _IsSettingsModified OrElse _CurrentlyFiredButtonName._IsSettingsModified
 
                 FillTreeviewSettings(m_ListSettings)
 
@@ -221,9 +226,7 @@ Public Class frmEveConfigSettings
 
                         'reset all controls
                         With HostsTreeView
-                            ' FillTreeviewSettings clears the tree only when the list is
-                            ' non-empty. This clear is what drops the last host node when the
-                            ' removed host was the only one.
+                            ' FillTreeviewSettings clears the tree again before it refills it.
                             .Nodes.Clear()
                             .Refresh()
                         End With
@@ -249,6 +252,10 @@ Public Class frmEveConfigSettings
 
     Private Sub btnCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CancelButton.Click
         Me.Close()
+    End Sub
+
+    Private Sub frmAlertConfig_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        RemoveHandler AlertOperations.SettingsUpdated, AddressOf UpdateConfigSetting
     End Sub
 
 
@@ -306,6 +313,7 @@ Public Class frmEveConfigSettings
                 _TRParentNode.NodeFont = New System.Drawing.Font(Control.DefaultFont, FontStyle.Bold)
 
                 _TRParentNode.Text += String.Empty
+                HostsTreeView.Nodes.Clear()
                 HostsTreeView.Nodes.Add(_TRParentNode)
 
 
@@ -473,7 +481,7 @@ Public Class frmEveConfigSettings
 
                                 If _CurrentlyFiredButtonName.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
-                                    _IsSettingsModified = _CurrentlyFiredButtonName._IsSettingsModified
+                                    _IsSettingsModified = _IsSettingsModified OrElse _CurrentlyFiredButtonName._IsSettingsModified
 
 
                                     FillTreeviewSettings(m_ListSettings)
@@ -493,7 +501,7 @@ Public Class frmEveConfigSettings
 
                                 If _CurrentlyFiredButtonName.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
-                                    _IsSettingsModified = _CurrentlyFiredButtonName._IsSettingsModified
+                                    _IsSettingsModified = _IsSettingsModified OrElse _CurrentlyFiredButtonName._IsSettingsModified
 
                                     FillTreeviewSettings(m_ListSettings)
 
