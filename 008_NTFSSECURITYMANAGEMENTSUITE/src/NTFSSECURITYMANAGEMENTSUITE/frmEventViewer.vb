@@ -21,6 +21,7 @@ Public Class frmEventViewer
     Private ServiceList As List(Of NTFSSecurityManagementSuiteCommon.Channel.Operations.ListenerStatusInfo)
 
     Private live_monitor As IMonitorService
+    Private live_monitor_factory As DuplexChannelFactory(Of IMonitorService)
     Private _IsMonitorPortChanged As Integer = 0
     Private m_IsServiceInDebugMode As Boolean
     Private IsIntentionalDisconnect As Boolean = False
@@ -144,10 +145,14 @@ Public Class frmEventViewer
                     ' another channel; it is reset when the service is seen stopped, so a restart
                     ' reconnects.
                     m_IsServiceInDebugMode = True
+                    live_monitor_factory = live_monitor_channel
                 End If
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, ex.Message, cname, "StartupWCFClient")
+            If (live_monitor_channel IsNot Nothing) Then
+                live_monitor_channel.Abort()
+            End If
         End Try
     End Sub
 
@@ -203,6 +208,14 @@ Public Class frmEventViewer
                 End If
             End Try
         End If
+        AbortMonitorFactory()
+    End Sub
+
+    Private Sub AbortMonitorFactory()
+        Dim factory As DuplexChannelFactory(Of IMonitorService) = Interlocked.Exchange(live_monitor_factory, Nothing)
+        If (factory IsNot Nothing) Then
+            factory.Abort()
+        End If
     End Sub
     Private Sub StartBackGroundWatcherForServiceInfo()
         Task.Factory.StartNew(AddressOf Me.BackgroundWatcher)
@@ -225,14 +238,18 @@ Public Class frmEventViewer
         If (WindowsService.IsRunning("NTFS Listener Service")) Then
             SetCurrentInfo()
         Else
-            StatusTextBox.Text = "Stopped"
-            ' Dropping the reference lets the next running poll build a new channel, and the stop
-            ' notice is written only once per session.
-            If (live_monitor IsNot Nothing) Then
-                live_monitor = Nothing
-                Me.EventViewerText.AppendText("Stopped Processing..." & vbNewLine & vbNewLine)
-            End If
-            m_IsServiceInDebugMode = False
+            If Me.IsDisposed Then Return
+            Me.BeginInvoke(Sub()
+                               StatusTextBox.Text = "Stopped"
+                               ' Dropping the reference lets the next running poll build a new channel, and the stop
+                               ' notice is written only once per session.
+                               If (live_monitor IsNot Nothing) Then
+                                   live_monitor = Nothing
+                                   Me.EventViewerText.AppendText("Stopped Processing..." & vbNewLine & vbNewLine)
+                               End If
+                               m_IsServiceInDebugMode = False
+                               AbortMonitorFactory()
+                           End Sub)
         End If
     End Sub
 End Class
