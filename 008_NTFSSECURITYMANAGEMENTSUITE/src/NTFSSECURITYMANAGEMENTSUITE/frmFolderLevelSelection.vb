@@ -15,8 +15,8 @@ Public Class frmFolderLevelSelection
     Private mSublevel As Int32 = 0
     Private mFinalvalue As Integer = 0
     ''' <summary>
-    ''' Shared by all three spinners. It holds the suffix last computed by any of them, which need
-    ''' not be the checked option's spinner.
+    ''' Shared by all three spinners. It holds the suffix last computed by any of them, until OK
+    ''' sets it to the checked option's suffix.
     ''' </summary>
     Private mSuffix As String = String.Empty
     Public Property ApplyLeafNodes As Boolean
@@ -96,6 +96,7 @@ Public Class frmFolderLevelSelection
             ' The spinner's Decimal value is narrowed to Integer; the designer range of 1 to 255
             ' always fits.
             Subfolderlevel = UDApplyafter.Value
+            RevokeSuffix = AfterSuffixLabel.Text
             ApplyonNlevel = False
             ApplyUptoNlevel = False
             ApplyLeafNodes = False
@@ -107,6 +108,7 @@ Public Class frmFolderLevelSelection
             End If
             ApplyUptoNlevel = True
             Subfolderlevel = UDApplyUpto.Value
+            RevokeSuffix = UptoSuffixLabel.Text
             ApplyafterNlevel = False
             ApplyonNlevel = False
             ApplyLeafNodes = False
@@ -118,6 +120,7 @@ Public Class frmFolderLevelSelection
             End If
             ApplyonNlevel = True
             Subfolderlevel = UDApplyOnlyon.Value
+            RevokeSuffix = OnlyonSuffixLabel.Text
             ApplyUptoNlevel = False
             ApplyafterNlevel = False
             ApplyLeafNodes = False
