@@ -12,6 +12,7 @@ Public Class frmFolderOptionLevels
     Dim _ApplyUptoNlevel As Boolean = False
     Dim _ApplyafterNlevel As Boolean = False
     Dim _Replacesuffix As String = String.Empty
+    Dim _ClosingFromOK As Boolean = False
 
 #Region "Properties"
 
@@ -88,6 +89,7 @@ Public Class frmFolderOptionLevels
 #End Region
 
     Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
+        _ClosingFromOK = True
         ' No option is checked when the form opens, so OK keeps the dialog open with this message
         ' until the user picks one.
         If ApplyLeafOnlyRadio.Checked = False And ApplyAfterRadio.Checked = False And ApplyOnlyonRadio.Checked = False And ApplyUptoRadio.Checked = False Then
@@ -148,6 +150,7 @@ Public Class frmFolderOptionLevels
                 Me.Close()
             End If
         End If
+        _ClosingFromOK = False
     End Sub
 
     Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click
@@ -290,11 +293,14 @@ Public Class frmFolderOptionLevels
     End Sub
 
     ''' <summary>
-    ''' Runs on every close, including Cancel and the title-bar close button, so it copies the
-    ''' checked option into the flags whatever closed the form. It only ever sets flags, never
-    ''' clears them, and the leaf branch leaves Subfolderlevel as it was.
+    ''' Runs on every close, including Cancel and the title-bar close button, but copies the
+    ''' checked option into the flags only when OK closed the form, and then reports OK to the
+    ''' caller. It only ever sets flags, never clears them, and the leaf branch leaves
+    ''' Subfolderlevel as it was.
     ''' </summary>
     Private Sub frmFolderOptionLevels_FormClosing(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+        If Not _ClosingFromOK Then Exit Sub
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         If (Me.ApplyUptoRadio.Checked = True) Then
             _ApplyUptoNlevel = True
             Subfolderlevel = CInt(Me.UDApplyUpto.Value)
