@@ -51,6 +51,7 @@ Public Class frmFolderSearchPattern
         If StartListView.Items.Count = 0 And EndListView.Items.Count = 0 Then
             MsgBox("Add at least one search pattern", MsgBoxStyle.Information, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap)
         Else
+            mAccepted = True
             Me.Close()
         End If
     End Sub
@@ -167,12 +168,17 @@ Public Class frmFolderSearchPattern
         AddEndButton.Enabled = Not (Len(Trim(EndTextBox.Text)) = 0)
     End Sub
     Private mItemIndex As Integer = 0
+    Private mAccepted As Boolean = False
     ''' <summary>
-    ''' Runs on every close, including Cancel and the title-bar button. It appends each list view
+    ''' Runs on every close, but acts only after OK; Cancel and the title-bar button keep the lists as Load took them. It appends each list view
     ''' item, in display order, to the lists currently held. Nothing is cleared here, so the lists
     ''' must be replaced beforehand to avoid carrying over earlier entries.
     ''' </summary>
     Private Sub frmFolderSearchPattern_FormClosing(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        If Not mAccepted Then
+            Return
+        End If
+        mAccepted = False
         If StartListView.Items.Count <> 0 Then
             For mItemIndex = 0 To StartListView.Items.Count - 1
                 SearchStartStringList.Add(StartListView.Items(mItemIndex).Text)
@@ -185,6 +191,21 @@ Public Class frmFolderSearchPattern
         End If
         SearchStartStringList = SearchStartStringList
         SearchEndStringList = SearchEndStringList
+    End Sub
+
+    ''' <summary>
+    ''' The caller fills the list views before showing the dialog; the lists start as those
+    ''' patterns, so Cancel hands them back unchanged.
+    ''' </summary>
+    Private Sub frmFolderSearchPattern_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Load
+        SearchStartStringList = New List(Of String)
+        SearchEndStringList = New List(Of String)
+        For mItemIndex = 0 To StartListView.Items.Count - 1
+            SearchStartStringList.Add(StartListView.Items(mItemIndex).Text)
+        Next
+        For mItemIndex = 0 To EndListView.Items.Count - 1
+            SearchEndStringList.Add(EndListView.Items(mItemIndex).Text)
+        Next
     End Sub
 
     Public Sub New()
