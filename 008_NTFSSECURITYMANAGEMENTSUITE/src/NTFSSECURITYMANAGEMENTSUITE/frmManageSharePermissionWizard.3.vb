@@ -189,6 +189,7 @@ Partial Public Class frmManageSharePermissionWizard
             Exit Sub
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, MODULE_NAME, "SavePermissionForExistingAccountsDB")
+            Throw
         Finally
             CloseRecordset(rs, True)
             CloseConnection(conn)
@@ -260,6 +261,7 @@ Partial Public Class frmManageSharePermissionWizard
             Exit Sub
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, MODULE_NAME, "SavePermissionForSelectedAccountsDB")
+            Throw
         Finally
             CloseRecordset(rs, True)
             CloseConnection(conn)
