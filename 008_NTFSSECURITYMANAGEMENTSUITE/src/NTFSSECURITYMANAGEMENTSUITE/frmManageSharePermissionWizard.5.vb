@@ -107,6 +107,8 @@ Partial Public Class frmManageSharePermissionWizard
                             If lstUsers.Count > 0 Then
                                 ' Maximum users comes from the first matching ACE entry.
                                 myMaxUser = lstUsers(0).Maximumusers
+                            Else
+                                myMaxUser = 0
                             End If
 
                             Dim names As String = ""
