@@ -232,7 +232,8 @@ Partial Public Class frmManageSharePermissionWizard
             REPORT_WINDOW.ShowDialog()
             REPORT_WINDOW.BringToFront()
         Catch X
-
+            mGlob.WriteToLog(Err.Number, X.Message, MODULE_NAME, "ShowPermissionReport")
+            MsgBox(X.Message, MsgBoxStyle.Critical, GStr_MsgCap)
         End Try
 
     End Sub
@@ -449,7 +450,7 @@ Partial Public Class frmManageSharePermissionWizard
             End Select
 
         Catch ex As Exception
-
+            mGlob.WriteToLog(Err.Number, ex.Message, MODULE_NAME, "RunBackgroundProcess")
         End Try
     End Sub
 
