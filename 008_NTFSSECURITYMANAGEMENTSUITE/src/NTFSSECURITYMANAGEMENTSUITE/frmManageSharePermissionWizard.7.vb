@@ -288,7 +288,7 @@ Partial Public Class frmManageSharePermissionWizard
     Private Sub RemoveSpecificOptionChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles _customRadio.CheckedChanged
         Try
 
-            _permissionsView.Visible = False
+            _folderTree.Visible = False
             _accountsGridPanel.Visible = False
             _accountTree.Visible = True
             _readOnlyRadio.Location = New System.Drawing.Point(9, 9)
@@ -399,7 +399,7 @@ Partial Public Class frmManageSharePermissionWizard
                         End If
                     End If
                 End If
-                If objsubNodes.ImageKey = "checked1" And Not (objsubNodes.Tag = "server" Or objsubNodes.Tag = "scanserver") Then
+                If objsubNodes.Parent IsNot Nothing AndAlso (objsubNodes.ImageKey = "checked1" And Not (objsubNodes.Tag = "server" Or objsubNodes.Tag = "scanserver")) Then
                     strTag = objsubNodes.Tag
                     ' The host name comes from the grandparent node. When the grandparent is
                     ' tagged WKC, DC or SERVER, the host is taken from one level higher.
