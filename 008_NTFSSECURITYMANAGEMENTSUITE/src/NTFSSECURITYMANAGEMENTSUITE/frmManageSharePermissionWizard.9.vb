@@ -266,6 +266,7 @@ Partial Public Class frmManageSharePermissionWizard
                             statusupdater.StartProcess(Nothing, "CollectSelectedShares", Nothing)
                         End If
                     End If
+                    objshartvw.Dispose()
                     objshartvw = Nothing
                 End If
             End If
@@ -387,6 +388,7 @@ Partial Public Class frmManageSharePermissionWizard
                                 statusupdater.StartProcess(Nothing, "CollectSelectedUsers", Nothing)
                             End If
                         End If
+                        objaccountselection.Dispose()
                         objaccountselection = Nothing
                     End If
                 End If
