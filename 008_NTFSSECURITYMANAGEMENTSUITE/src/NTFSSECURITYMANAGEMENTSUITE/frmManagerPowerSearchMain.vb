@@ -257,6 +257,7 @@ Public Class frmManagerSearchMain
         Dim StrSearchStartFolderlist As List(Of String) = New List(Of String)
         Dim StrSearchEndFolderlist As List(Of String) = New List(Of String)
         Dim objShareFolderCollection() As Object = Nothing
+        Dim blnFailed As Boolean = False
 
         Me.Refresh()
         Cursor.Current = Cursors.WaitCursor
@@ -313,11 +314,16 @@ ExitPart:
         ' This runs on both the success and the error path, so any window-update lock is released
         ' even when a step fails.
         ReportHelpers.LockWindowUpdate(0)
+        If blnFailed Then
+            On Error GoTo 0
+            Throw New ApplicationException("Failed to prepare search '" & strSearchName & "'.")
+        End If
         Exit Sub
 
 ErrPart:
         'Write into log
         WriteToLog(Err.Number, Err.Description, MODULE_NAME, "PrepareFolderPermissionsReport")
+        blnFailed = True
         Resume ExitPart
     End Sub
 
@@ -329,8 +335,8 @@ ErrPart:
                 strSearchName = lstSavedReports.SelectedItems(0).Text
                 ' MObjReportInfo is never created in this form; the caller must assign it before
                 ' Run is clicked. If it is Nothing, the first member write in
-                ' PrepareFolderPermissionsReport fails and is only logged, and the lines after
-                ' this call then throw into the Catch below.
+                ' PrepareFolderPermissionsReport fails, is logged, and is then thrown into the
+                ' Catch below.
                 Call Me.PrepareFolderPermissionsReport(strSearchName, MObjReportInfo)
                 ' Run closes with DialogResult.OK and the category "Manager Power Search".
                 ' Edit-then-run uses Yes and a different category, so the caller can tell the two
@@ -409,6 +415,9 @@ ErrPart:
         End If
 
 ExitPart:
+        Dim intErrNumber As Integer = Err.Number
+        Dim strErrDescription As String = Err.Description
+        If intErrNumber <> 0 Then WriteToLog(intErrNumber, strErrDescription, MODULE_NAME, "GetSearchPermReportLevelOptions")
         ' An error can jump here mid-way, so whatever is still open (non-zero State) is closed
         ' here as well.
         If Not objRS Is Nothing Then
@@ -419,6 +428,7 @@ ExitPart:
         End If
         objConn = Nothing
         objRS = Nothing
+        If intErrNumber <> 0 Then Err.Raise(intErrNumber, MODULE_NAME, strErrDescription)
         Exit Sub
     End Sub
 
@@ -528,6 +538,7 @@ ExitPart:
 
                 ' Show the PM report wizard
                 result = frmPowersearch.ShowDialog()
+                frmPowersearch.Dispose()
                 frmPowersearch = Nothing
 
                 If result <> DialogResult.Cancel Then
@@ -579,6 +590,7 @@ ExitPart:
                 strSelectedSavedReport = lstSavedReports.SelectedItems(0).Text
                 frmSearchSummary.LoadManagerSearchSummary(strSelectedSavedReport)
                 frmSearchSummary.ShowDialog()
+                frmSearchSummary.Dispose()
                 frmSearchSummary = Nothing
             End If
         Catch ex As Exception
