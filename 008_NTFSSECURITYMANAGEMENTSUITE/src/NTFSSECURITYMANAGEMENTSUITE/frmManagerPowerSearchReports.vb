@@ -537,6 +537,7 @@ Public Class frmManagerPowerSearchReports
             ' Errors are only logged and never rethrown, so callers cannot tell a failed run from
             ' an empty one.
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, SECTIONNAME, "CollectReport")
+            LockWindowUpdate(0)
         End Try
     End Sub
 
