@@ -86,6 +86,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "AddAccountProfileToDBUserEnumeration")
+            CloseDbObjectsQuietly(objConnection, objRSTmp, bRSOpened, bConnected)
         End Try
 
     End Sub
@@ -174,6 +175,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "AddServersForPermissionsReportsInDBInteractive")
+            CloseDbObjectsQuietly(objConnection, objRSTmp, bRSOpened, bConnected)
         End Try
 
     End Sub
@@ -282,7 +284,7 @@ Partial Public Class frmManagerPowerSearchWizard
     End Sub
 
     ''' <summary>
-    ''' There is no Try block here, so database errors go to the caller.
+    ''' Database errors close what is open and go on to the caller.
     ''' ValidateProfileAndStoreServers catches and logs them.
     ''' </summary>
     Private Sub SaveHostListForProfile(ByVal objScanProfileFullName As String, ByRef objEnumType As String, ByRef objListOfServers As List(Of String), ByVal objProfileName As String)
@@ -303,6 +305,7 @@ Partial Public Class frmManagerPowerSearchWizard
         End If
 
         If bConnected = True Then
+            Try
             strscanprofilename = objScanProfileFullName
 
 
@@ -345,6 +348,31 @@ Partial Public Class frmManagerPowerSearchWizard
             End If
 
 
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                ReportHelpers.CloseConnection(objConnection)
+            Else
+                ReportHelpers.CloseDBConnectionEx(objConnection)
+            End If
+            Catch
+                CloseDbObjectsQuietly(objConnection, objRSTmp, bRSOpened, bConnected)
+                Throw
+            End Try
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Closes the recordset and connection left open by an error, ignoring errors while closing.
+    ''' </summary>
+    Private Sub CloseDbObjectsQuietly(ByVal objConnection As Object, ByVal objRSTmp As Object, ByVal bRSOpened As Boolean, ByVal bConnected As Boolean)
+        On Error Resume Next
+        If bRSOpened AndAlso objRSTmp IsNot Nothing Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                ReportHelpers.CloseRecordset(objRSTmp, True)
+            Else
+                ReportHelpers.CloseRecordsetEx(objRSTmp)
+            End If
+        End If
+        If bConnected AndAlso objConnection IsNot Nothing Then
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(objConnection)
             Else
