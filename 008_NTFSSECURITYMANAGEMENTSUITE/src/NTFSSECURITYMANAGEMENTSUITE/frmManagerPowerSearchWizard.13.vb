@@ -161,6 +161,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
 ' The handler falls straight into the exit block, so cleanup runs after both success and error.
 ErrorHandler:
+        mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "GetSearchPermReportLevelOptions")
 LineExit:
         If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
             If RsTab IsNot Nothing Then
@@ -179,7 +180,7 @@ LineExit:
             RsTab = Nothing
         ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
             ReportHelpers.CloseRecordsetEx(RsTab)
-            ReportHelpers.CloseDBConnectionEx(ObjSQLCon)
+            ReportHelpers.CloseDBConnectionEx(objConnection)
             objSQLCMD = Nothing
         End If
     End Sub
@@ -241,7 +242,7 @@ LineExit:
                         objSharedFolder.IncludeSubFolders = RsTab("Include subFolders").Value
                         objSharedFolder.SubFolderLevel = RsTab("Folder Level").Value
 
-                        Call SetIncludeSubFolders(lstFolderlist.Rows(LCase(strfolpath)), strfolpath, RsTab("Include subfolders").Value, RsTab("Folder Level").Value, colSharedFolders)
+                        Call SetIncludeSubFolders(FindFolderRow(lstFolderlist, strfolpath), strfolpath, RsTab("Include subfolders").Value, RsTab("Folder Level").Value, colSharedFolders)
 
                     Else
                         objSharedFolder = New SharedFolderInfo
@@ -300,6 +301,13 @@ LineExit:
         System.Windows.Forms.Cursor.Current = Cursors.Default
 
     End Sub
+
+    Private Function FindFolderRow(ByVal lstFolderlist As DataGridView, ByVal strfolpath As String) As DataGridViewRow
+        For Each objRow As DataGridViewRow In lstFolderlist.Rows
+            If LCase(CStr(objRow.Cells(0).Value)) = LCase(strfolpath) Then Return objRow
+        Next
+        Return Nothing
+    End Function
 
 End Class
 End Namespace
