@@ -93,6 +93,21 @@ Partial Public Class frmManagerPowerSearchWizard
             Exit Sub
         Catch excp As Exception
             mGlob.WriteToLog(VB.Err.Number, VB.Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "LoadSelectedProfileForObjectEnum")
+            If blnFlg Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    ReportHelpers.CloseRecordset(rstHostsList, True)
+                Else
+                    ReportHelpers.CloseRecordsetEx(rstHostsList)
+                End If
+            End If
+            If dbOpen Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    ReportHelpers.CloseConnection(cnnManagerDB)
+                Else
+                    ReportHelpers.CloseDBConnectionEx(cnnManagerDB)
+                End If
+            End If
+            Cursor.Current = Cursors.Default
         End Try
 
     End Sub
@@ -105,6 +120,7 @@ Partial Public Class frmManagerPowerSearchWizard
             ' key and nothing here catches it.
             objItemInfo = colSharedFolders.Item(LCase(strKey))
             objItemInfo.IncludeSubFolders = blnIncludeSubFolders
+            objItemInfo.SubFolderLevel = intSubFolderLevel
         End If
     End Sub
 
@@ -169,6 +185,20 @@ Partial Public Class frmManagerPowerSearchWizard
 
         Catch excp As Exception
             mGlob.WriteToLog(VB.Err.Number, VB.Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "IsValidSearchReport")
+            If rstReport IsNot Nothing AndAlso rstReport.state Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    ReportHelpers.CloseRecordset(rstReport, True)
+                Else
+                    ReportHelpers.CloseRecordsetEx(rstReport)
+                End If
+            End If
+            If dbOpen Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    ReportHelpers.CloseConnection(cnnManagerDB)
+                Else
+                    ReportHelpers.CloseDBConnectionEx(cnnManagerDB)
+                End If
+            End If
         End Try
 
         ' True only when the query ran and found no report with this task name. A failed open or
