@@ -456,9 +456,11 @@ Partial Public Class frmManagerPowerSearchWizard
             tempPath = strPath.Replace("*$^&@", "").Trim()
             If Not blnIsCancelled AndAlso Not String.IsNullOrEmpty(strPath) AndAlso strPath.StartsWith("*$^&@") Then
 
-                ' For nested nodes, the parent name passed on is the grandparent's text. This
-                ' assumes the node sits at least two levels below a root.
-                AddCollectedUsersToGrid(ResultsGrid, PresentNode.Text, tempPath, PresentNode.Parent.Parent.Text)
+                ' For nested nodes, the parent name passed on is the grandparent's text. A node
+                ' without a grandparent passes an empty parent name, as roots do.
+                Dim strGrandParentText As String = String.Empty
+                If PresentNode.Parent IsNot Nothing AndAlso PresentNode.Parent.Parent IsNot Nothing Then strGrandParentText = PresentNode.Parent.Parent.Text
+                AddCollectedUsersToGrid(ResultsGrid, PresentNode.Text, tempPath, strGrandParentText)
 
             ElseIf Not blnIsCancelled AndAlso (Not String.IsNullOrEmpty(strPath)) AndAlso PresentNode.Tag = "UserList" Then
                 Call NtfsSecurityReports.ReportHelpers.GetSavedUserAccounts(PresentNode.Text, dicUserDetails)
