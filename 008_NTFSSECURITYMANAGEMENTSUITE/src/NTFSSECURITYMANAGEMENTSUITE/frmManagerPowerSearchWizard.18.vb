@@ -311,6 +311,7 @@ NEXTTSHARE:
             SearchStartStringlist = objEO.SearchStartStringList
             SearchEndStringlist = objEO.SearchEndStringList
 
+            objEO.Dispose()
             objEO = Nothing
         Catch ex1 As Exception
             ex = ex1
