@@ -112,6 +112,7 @@ Partial Public Class frmManagerPowerSearchWizard
         IntLoop = 0
         Try
             For Each childNode As TreeNode In trvShareFolder.Nodes
+                Try
                 If Not childNode Is Nothing And childNode.ImageKey = "checked1" And Not (childNode.Tag = "server" Or childNode.Tag = "scanserver") Then
                     host = CType(childNode.Tag, String)
                 End If
@@ -126,7 +127,7 @@ Partial Public Class frmManagerPowerSearchWizard
                         If _accountsByServer.ContainsKey(childNode.Text) = False Then
                             Dim users As List(Of String) = New List(Of String)
                             users.Add(share)
-                            users.Add(childNode.Parent.Text)
+                            users.Add(If(childNode.Parent Is Nothing, String.Empty, childNode.Parent.Text))
                             _accountsByServer.Add(childNode.Text, users)
                         End If
 
@@ -134,6 +135,9 @@ Partial Public Class frmManagerPowerSearchWizard
                     End If
                 End If
                 SearchSharesSubNodesUsers1(childNode, blnIsCanelled, blnCollect)
+                Catch childExp As Exception
+                    WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "CollectSelectedUsers1")
+                End Try
 
             Next
         Catch exp As Exception
