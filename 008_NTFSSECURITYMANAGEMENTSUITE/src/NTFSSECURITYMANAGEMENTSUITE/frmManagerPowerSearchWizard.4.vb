@@ -240,7 +240,7 @@ Partial Public Class frmManagerPowerSearchWizard
         Dim sHostNames() As String = Nothing
         Dim objADOConnection As Object = Nothing
         Dim objADORecordset As Object = Nothing
-        Dim eof_Renamed As Boolean
+        Dim eof_Renamed As Boolean = True
         Dim ScopeName As String
         Dim Hostcounter As Int16
         Dim ObjFileInfoCollForDict As List(Of DomainUserNameandPasswordInfo)
