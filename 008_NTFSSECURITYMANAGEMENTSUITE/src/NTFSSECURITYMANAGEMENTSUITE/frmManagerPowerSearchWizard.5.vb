@@ -125,7 +125,7 @@ Partial Public Class frmManagerPowerSearchWizard
         m_Node = e.Node
         ' The node needs at least one child, otherwise FirstNode is Nothing. DoEvents lets the
         ' status text paint before it is cleared.
-        If m_Node.FirstNode.ImageKey = "torch" Then
+        If m_Node.FirstNode IsNot Nothing AndAlso m_Node.FirstNode.ImageKey = "torch" Then
             Global.My.Forms.MainForm.msg.Text = "Searching servers in '" & m_Node.Text & "' domain..."
             Application.DoEvents()
             Global.My.Forms.MainForm.msg.Text = ""
