@@ -349,9 +349,9 @@ Partial Public Class frmManagerPowerSearchWizard
             End If
 
         Catch ex As Exception
-            ' On an exception the result keeps whatever it held at that point: False from the
-            ' start, or True if a folder was already found.
-            NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "HostSelChangedForObjectEnumeration_Profile")
+            ' On an exception the status of the remaining folders is unknown, so the result is True.
+            FindServersWithoutStatus = True
+            NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "FindServersWithoutStatus")
         End Try
 
     End Function
