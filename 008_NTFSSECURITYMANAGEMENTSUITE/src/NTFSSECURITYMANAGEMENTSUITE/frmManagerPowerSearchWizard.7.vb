@@ -170,6 +170,22 @@ Partial Public Class frmManagerPowerSearchWizard
 
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "PrepareSelectedServersListForShareEnum")
 
+            If Not (objRs Is Nothing) Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    ReportHelpers.CloseRecordset(objRs, True)
+                Else
+                    ReportHelpers.CloseRecordsetEx(objRs)
+                End If
+            End If
+
+            If Not (objConn Is Nothing) Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    ReportHelpers.CloseConnection(objConn)
+                Else
+                    ReportHelpers.CloseDBConnectionEx(objConn)
+                End If
+            End If
+
         End Try
 
         Return strServerList
@@ -270,7 +286,7 @@ L1:
 
     Public Sub SaveSearch(ByVal blnProceedDataCollection As Boolean, Optional ByRef strSearchReportName As String = Nothing)
 
-        Dim intSearchType As Short
+        Dim intSearchType As Short = 255
         Dim strTaskName As String = ""
         Dim objSearchCriteriaStringCollection As New List(Of String)
         Dim mCol_Servers As New Dictionary(Of String, List(Of String))
