@@ -97,7 +97,8 @@ Partial Public Class frmModifyPermissions
                             ' One missing folder or file ends the whole import. Nodes already
                             ' added stay in the tree, and the function returns False.
                             MsgBox("The folder UNC path is incorrect.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
-                            Exit Function
+                            BooleanType = False
+                            GoTo Fin
                         End If
                     End If
                 End If
@@ -415,13 +416,13 @@ Fin:
 
 
                         Dim strReporterrorString As String
-                        If objrightsEnum.IsErrorFreeStatus Then
+                        If IsErrorFreeStatus Then
                             ReportDescription = "Task Completed Successfully"
                         Else
                             ReportDescription = "Task completed with the following errors."
                             ReportDescription = ReportDescription & vbCrLf
                             ReportDescription = ReportDescription & "Errors: "
-                            For Each strReporterrorString In objrightsEnum.ErrorDescription
+                            For Each strReporterrorString In ErrorDescription
                                 ReportDescription = ReportDescription & strReporterrorString
                             Next
                         End If
