@@ -68,7 +68,7 @@ Partial Public Class frmModifyPermissions
                         str_Modify = "Read Attributes"
                     End If
                 Case "Read Extended Attributes"
-                    If Not (_basicPermissions.Contains("Full Control") Or _basicPermissions.Contains("Modify") Or _basicPermissions.Contains("ReadandExecute") Or _basicPermissions.Contains("Read")) Then
+                    If Not (_basicPermissions.Contains("Full Control") Or _basicPermissions.Contains("Modify") Or _basicPermissions.Contains("ReadAndExecute") Or _basicPermissions.Contains("Read")) Then
                         _addedAccounts.Add("Read Extended Attributes")
                         str_Modify = "Read Extended Attributes"
                     End If
@@ -105,7 +105,7 @@ Partial Public Class frmModifyPermissions
                         str_Modify = "Delete"
                     End If
                 Case "Read Permissions"
-                    If Not (_basicPermissions.Contains("Full Control") Or _basicPermissions.Contains("Modify") Or _basicPermissions.Contains("ReadandExecute") Or _basicPermissions.Contains("Read")) Then
+                    If Not (_basicPermissions.Contains("Full Control") Or _basicPermissions.Contains("Modify") Or _basicPermissions.Contains("ReadAndExecute") Or _basicPermissions.Contains("Read")) Then
                         _addedAccounts.Add("Read Permissions")
                         str_Modify = "Read Permissions"
                     End If
@@ -356,6 +356,7 @@ loc_EvalCheck:
             End If
             BRSelectionInfoObject = Nothing
             objGrantPermissionsConfiguration.Close()
+            objGrantPermissionsConfiguration.Dispose()
             objGrantPermissionsConfiguration = Nothing
             ' The path and account grids are rebuilt after every wizard run, cancelled or not. The
             ' share list is cleared first so the path is added on its own.
@@ -380,6 +381,7 @@ loc_EvalBypass:
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "btnGrantcall_Click")
         Finally
+            If objGrantPermissionsConfiguration IsNot Nothing Then objGrantPermissionsConfiguration.Dispose()
             If gvssBackEndDatabase = True Then ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
         End Try
     End Sub
