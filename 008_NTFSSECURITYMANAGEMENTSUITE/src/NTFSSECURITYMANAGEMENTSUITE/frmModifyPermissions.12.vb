@@ -168,7 +168,7 @@ NextStep:
         ' are stored once.
         SelectedAccountlist.Clear()
         For Each item As DataGridViewRow In lvwSelectedAccounts.Rows
-            If Not String.IsNullOrEmpty(item.Cells(0).Value.Trim()) Then
+            If Not String.IsNullOrEmpty(Convert.ToString(item.Cells(0).Value).Trim()) Then
                 If (item.Cells(0).Value <> ("Click here to add user or group accounts")) Then
                     If Not (SelectedAccountlist.Contains(item.Cells(0).Value.Trim())) Then
                         SelectedAccountlist.Add(item.Cells(0).Value.Trim())
@@ -417,6 +417,7 @@ Eval:
             End If
 
 NextStep:
+            objAccountSelection.Dispose()
             objAccountSelection = Nothing
             BRSelectionInfoObject = Nothing
             If blnIsConnected Then
@@ -425,6 +426,9 @@ NextStep:
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "btnAddBasicAccount_Click")
         Finally
+            If objAccountSelection IsNot Nothing Then
+                objAccountSelection.Dispose()
+            End If
             If blnIsConnected Then
                 ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
             End If
