@@ -240,6 +240,7 @@ NextReplace:
                 End If
             End If
 
+            selectedIndexFrmReplace.Dispose()
             selectedIndexFrmReplace = Nothing
             PermissionChangeinfo = Nothing
             If BackupDatabase = True Then
@@ -473,6 +474,7 @@ NextReplace:
                     Exit Sub
                 End If
             End If
+            selectedIndexFrmReplace.Dispose()
             selectedIndexFrmReplace = Nothing
             PermissionChangeinfo = Nothing
             If BackupDatabase = True Then
