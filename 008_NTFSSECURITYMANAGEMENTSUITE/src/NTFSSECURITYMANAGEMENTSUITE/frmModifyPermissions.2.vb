@@ -75,8 +75,6 @@ Partial Public Class frmModifyPermissions
     ''' </summary>
     Public Property IsSearchLoaded() As Boolean
         Get
-            ' Reads the same field as IsDirectoryEnumerated, so the two properties can never
-            ' disagree.
             Return _isLoading
         End Get
         Set(ByVal value As Boolean)
@@ -87,14 +85,13 @@ Partial Public Class frmModifyPermissions
     ''' <summary>
     ''' Used to track the status if Search is loaded
     ''' </summary>
+    Private _isDirectoryEnumeratedState As Boolean
     Public Property IsDirectoryEnumerated() As Boolean
         Get
-            ' Reads the same field as IsSearchLoaded. Setting this property also changes the
-            ' search-loaded state.
-            Return _isLoading
+            Return _isDirectoryEnumeratedState
         End Get
         Set(ByVal value As Boolean)
-            _isLoading = value
+            _isDirectoryEnumeratedState = value
         End Set
     End Property
 
@@ -124,14 +121,13 @@ Partial Public Class frmModifyPermissions
     ''' Property stores the selected Subfolder list
     ''' </summary>
     ''' <returns>List of string stored in variable</returns>
+    Private _selectedSubfolderPaths As New List(Of String)
     Public Property Selectedpath() As List(Of String)
         Get
-            ' Returns _basicPermissionNames, not a separate path list. Code that uses both names
-            ' works on one list.
-            Return _basicPermissionNames
+            Return _selectedSubfolderPaths
         End Get
         Set(ByVal value As List(Of String))
-            _basicPermissionNames = value
+            _selectedSubfolderPaths = value
         End Set
     End Property
 
