@@ -36,9 +36,9 @@ Partial Public Class frmModifyPermissions
                     serverName = Mid(serverEntry, InStr(serverEntry, "\") + 1)
 
                 Else
-                    ' With no "\", the first character is dropped, and the rest is matched against
+                    ' With no "\", the whole entry is matched against
                     ' Src with "\\" put in front of it.
-                    serverName = Mid(serverEntry, 2)
+                    serverName = serverEntry
 
                 End If
 
@@ -158,11 +158,14 @@ Partial Public Class frmModifyPermissions
         Catch ex As Exception
 
             IsErrorFreeStatus = False
-            ' 76 is the VB "Path not found" error. Any other error only clears IsErrorFreeStatus
-            ' and is neither logged nor added to ErrorDescription.
+            ' 76 is the VB "Path not found" error. Any other error is logged and added to
+            ' ErrorDescription with its own description.
             If Err.Number = 76 Then
                 ErrorDescription.Add(SharePath & " not found")
                 WriteToLog(Err.Number, SharePath & " not found", MODULE_NAME, "LoadUsersforDirectory")
+            Else
+                ErrorDescription.Add(Err.Description)
+                WriteToLog(Err.Number, Err.Description, MODULE_NAME, "LoadUsersforDirectory")
             End If
         End Try
 
