@@ -26,9 +26,9 @@ Partial Public Class frmModifyPermissions
             Me.mobjProcessingDialog.SetReportDescription("Enumerating """ & GetPathNameFromUNCPath(UncPath) & """subfolders and files. Please wait...")
             GetFolders()
 
+            Me.mobjProcessingDialog.CloseDialog()
         End If
 
-        Me.mobjProcessingDialog.CloseDialog()
     End Sub
 
     Public Sub GetFolders()
