@@ -232,12 +232,12 @@ Partial Public Class frmModifyPermissions
 
                 Else
 
-                    ' A leaf node moves the count by exactly one, following TreeNode.Checked.
+                    ' A leaf node moves the count by exactly one, following its check image or TreeNode.Checked.
                     If (selectedparentnode.GetNodeCount(False) = 0) Then
                         If gobjReportInfo.AllowDomainSelection Then
                             SetParentNodeChkImage(selectedparentnode)
                         End If
-                        If selectedparentnode.Checked = True Then
+                        If selectedparentnode.Checked = True OrElse selectedparentnode.ImageKey = "checked1" Then
                             _checkedCount = _checkedCount + 1
                         Else
                             _checkedCount = _checkedCount - 1
@@ -273,7 +273,8 @@ Partial Public Class frmModifyPermissions
 
                         End If
 
-                        If selectedparentnode.Checked = True Then
+                        intParentSubNodeCount = CShort(selectedparentnode.GetNodeCount(False))
+                        If selectedparentnode.Checked = True OrElse selectedparentnode.ImageKey = "checked1" Then
                             _checkedCount = _checkedCount + intParentSubNodeCount
                         Else
                             _checkedCount = _checkedCount - intParentSubNodeCount
