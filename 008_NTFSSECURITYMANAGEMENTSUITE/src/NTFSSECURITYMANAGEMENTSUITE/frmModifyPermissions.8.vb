@@ -571,15 +571,13 @@ Partial Public Class frmModifyPermissions
                     DomainsGrid(4, 18).Value = "Check"
                 End If
             End If
-            ' For this value only row 0 is marked, with no other rows, and the deny side has no
-            ' branch for any other whole value.
+            ' For this value the recursive call draws it as FullControl, as on the allow side, and
+            ' the deny side has no branch for any other whole value.
             If e1 = 268435456 Then
                 If ename = True Then
-                    DomainsGrid(2, 0).Value = IconImageList.Images(1)
-                    DomainsGrid(4, 0).Value = "Disable"
+                    SetAdvancedDenyRights(FileSystemRights.FullControl, True)
                 Else
-                    DomainsGrid(2, 0).Value = IconImageList.Images(0)
-                    DomainsGrid(4, 0).Value = "Check"
+                    SetAdvancedDenyRights(FileSystemRights.FullControl, False)
                 End If
             End If
 
@@ -635,11 +633,11 @@ Partial Public Class frmModifyPermissions
     End Sub
     ''' <summary>
     ''' Space on an icon column does the same toggle as a click, so keep this handler in step with
-    ''' OnPermissionCellClick. AndAlso means other keys never read CurrentCell, but for Space a
-    ''' current cell must exist, and nothing here catches an exception.
+    ''' OnPermissionCellClick. AndAlso means other keys never read CurrentCell, Space with no
+    ''' current cell does nothing, and nothing here catches an exception.
     ''' </summary>
     Private Sub OnPermissionKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles DomainsGrid.KeyDown
-        If e.KeyCode = Keys.Space AndAlso (DomainsGrid.CurrentCell.ColumnIndex = 1 Or DomainsGrid.CurrentCell.ColumnIndex = 2) Then
+        If e.KeyCode = Keys.Space AndAlso DomainsGrid.CurrentCell IsNot Nothing AndAlso (DomainsGrid.CurrentCell.ColumnIndex = 1 Or DomainsGrid.CurrentCell.ColumnIndex = 2) Then
             Dim colIndex As Integer
             Dim stateCell As DataGridViewCell
             Dim rowIndex As Integer = DomainsGrid.CurrentCell.RowIndex
