@@ -245,7 +245,6 @@ Public Class frmOrphanedSID
             fileEntries = Directory.GetFiles(targetDirectory)
             For Each strFileName As String In fileEntries
                 CollectFoldersandFilesDacl(strFileName)
-                ProcessFile(strFileName)
             Next
             subdirectoryEntries = Directory.GetDirectories(targetDirectory)
             For Each strFolderName As String In subdirectoryEntries
@@ -263,8 +262,9 @@ Public Class frmOrphanedSID
             Return
         End If
         Dim itm As ListViewItem
+        SelectedOrphanedSID.Clear()
         For Each itm In Me.OrphanedSidListView.CheckedItems
-            ' Appends to SelectedOrphanedSID without clearing it. Refresh is what clears it.
+            ' SelectedOrphanedSID is cleared above, so it holds only the SIDs checked now.
             SelectedOrphanedSID.Add(itm.Text)
         Next
         Me.DialogResult = Windows.Forms.DialogResult.OK
@@ -771,7 +771,7 @@ Public Class frmOrphanedSID
                 SetStausTextnew(orfolder, GetPathNameFromUNCPath(strSubfoldersharepath), "Collecting Orphaned SIDs...", "")
                 CollectSelectedAccountDirPermissionswithSubdir(strSubfoldersharepath)
             End If
-            If (blnApply = True) Then
+            If (blnApply = True) AndAlso (intSubfolderNthlevelCount <= 0) Then
                 SetStausTextnew(orfolder, GetPathNameFromUNCPath(strSubfoldersharepath), "Collecting Orphaned SIDs...", "")
                 TraverseFilestoCollectAccountWithoutRecursion(strSubfoldersharepath)
             End If
