@@ -413,6 +413,7 @@ ErrHandler:
             StatusLabel.Text = "Status: Canceled"
             txtStatus.Text = "Canceling..."
             Reportnotavailable()
+            If blnConnected Then CloseConnection(cnADODB)
             Exit Sub
         End If
         If blnConnected Then
