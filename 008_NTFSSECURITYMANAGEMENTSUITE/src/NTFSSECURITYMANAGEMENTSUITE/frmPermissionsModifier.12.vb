@@ -134,7 +134,11 @@ Partial Public Class frmPermissionsModifier
             Else
                 ' When the profile query returns False, the root is shown with a single
                 ' link-styled child instead of profile entries.
-                ln_SharetvwNode = is_trvwShareFiles.Nodes.Add("SCAN SHARE", "Scan Profiles (Shares)")
+                If is_trvwShareFiles.Nodes.ContainsKey("SCAN SHARE") Then
+                    ln_SharetvwNode = is_trvwShareFiles.Nodes.Item("SCAN SHARE")
+                Else
+                    ln_SharetvwNode = is_trvwShareFiles.Nodes.Add("SCAN SHARE", "Scan Profiles (Shares)")
+                End If
                 ln_SharetvwNode.ImageKey = "dots"
                 ln_SharetvwNode.SelectedImageKey = "dots"
                 ln_SharetvwNode.NodeFont = New Font("Tahoma", 8, FontStyle.Bold)
@@ -193,7 +197,7 @@ Partial Public Class frmPermissionsModifier
             '---------------------------------------------------------------
 
         Catch ex As Exception
-
+            Call WriteToLog(Err.Number, Err.Description, MODULE_NAME, "RefreshScanProfileTree")
         End Try
 
     End Sub
