@@ -337,7 +337,7 @@ L1:
 				_currentNode.Nodes.Item(0).Remove()
 			End If
 		End If
-		If (_currentNode.ImageKey = "ShareList" And _currentNode.FirstNode.Tag = "#FOLDER#") Then
+		If (_currentNode.ImageKey = "ShareList" AndAlso _currentNode.FirstNode.Tag = "#FOLDER#") Then
 			If (_currentNode.Nodes.ContainsKey("#FOLDER#")) Then
 				_currentNode.Nodes.Item("#FOLDER#").Remove()
 			End If
@@ -354,7 +354,7 @@ L1:
 				_currentNode.Nodes.Item(0).Remove()
 			End If
 		End If
-		If (_currentNode.Tag = "ScanShares" And _currentNode.FirstNode.Tag = "#FOLDER#") Then
+		If (_currentNode.Tag = "ScanShares" AndAlso _currentNode.FirstNode.Tag = "#FOLDER#") Then
 			'Remove the dummy node.
 			If (_currentNode.Nodes.ContainsKey("#FOLDER#")) Then
 				_currentNode.Nodes.Item("#FOLDER#").Remove()
@@ -371,7 +371,7 @@ L1:
 			End If
 		End If
 		'Handle the case where the shares is expanded.
-		If (_currentNode.ImageKey = "shares" And _currentNode.FirstNode.Tag = "#FOLDER#") Then
+		If (_currentNode.ImageKey = "shares" AndAlso _currentNode.FirstNode.Tag = "#FOLDER#") Then
 			'Remove the dummy node.
 			If (_currentNode.Nodes.ContainsKey("#FOLDER#")) Then
 				_currentNode.Nodes.Item("#FOLDER#").Remove()
