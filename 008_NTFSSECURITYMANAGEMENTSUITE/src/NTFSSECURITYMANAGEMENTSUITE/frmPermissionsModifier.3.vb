@@ -176,15 +176,21 @@ Partial Public Class frmPermissionsModifier
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     myadoconn = CreateObject("ADODB.Connection")
                     If ReportHelpers.OpenConnection(myadoconn, pStr_DBName) = True Then
-                        myadoDataReader = CreateObject("ADODB.Recordset")
-                        If ReportHelpers.OpenRecordSet(myadoDataReader, "Select * from [tblShares] where [ServerName] in (" + strShareNames + ")", myadoconn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly) Then
-                            While Not myadoDataReader.EOF
-                                AddSharesToRespectiveDomain(myadoDataReader("DomainName").Value, myadoDataReader("ServerName").Value, myadoDataReader("Share Path").Value, pTRS, pBln_IsInventory, ISProfile)
-                                myadoDataReader.MoveNext()
-                            End While
-                            ReportHelpers.CloseRecordset(myadoDataReader, True)
-                        End If
-                        ReportHelpers.CloseConnection(myadoconn)
+                        Try
+                            myadoDataReader = CreateObject("ADODB.Recordset")
+                            If ReportHelpers.OpenRecordSet(myadoDataReader, "Select * from [tblShares] where [ServerName] in (" + strShareNames + ")", myadoconn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly) Then
+                                Try
+                                    While Not myadoDataReader.EOF
+                                        AddSharesToRespectiveDomain(myadoDataReader("DomainName").Value, myadoDataReader("ServerName").Value, myadoDataReader("Share Path").Value, pTRS, pBln_IsInventory, ISProfile)
+                                        myadoDataReader.MoveNext()
+                                    End While
+                                Finally
+                                    ReportHelpers.CloseRecordset(myadoDataReader, True)
+                                End Try
+                            End If
+                        Finally
+                            ReportHelpers.CloseConnection(myadoconn)
+                        End Try
                     End If
                 ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     If ReportHelpers.OpenDBConnectionEx(myadoconn, pStr_DBName) Then
