@@ -80,7 +80,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                 strshareentry = Mid(strshareentry, 1, (Len(strshareentry) - 1))
             End If
 
-            If String.Equals(strshareentry.IndexOf(1), "/", StringComparison.InvariantCultureIgnoreCase) Then
+            If String.Equals(Mid(strshareentry, 2, 1), "/", StringComparison.InvariantCultureIgnoreCase) Then
                 If Not ReportHelpers.IsValidUNCPath(strshareentry) Then
                     MsgBox("The share/folder UNC path is incorrect.", MsgBoxStyle.Exclamation, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap)
                     Exit Sub
