@@ -166,7 +166,7 @@ Partial Public Class frmPermissionsModifier
                                 If IsErrorFreeStatus Then
                                     Call FillAccountGrid(SelectionGrid, SecondaryGrid)
                                     ShowCurrentOwner(_currentAccount)
-                                    _searchText = FolderTree.SelectedNode.FullPath.ToString
+                                    _searchText = lv_Notesel.FullPath.ToString
 
                                     If _searchText.StartsWith("Local Drives") Then
                                         AddButton.Enabled = False
@@ -281,13 +281,13 @@ Partial Public Class frmPermissionsModifier
                     End If
 
                 Else
-                    ' A leaf is counted from its Checked property, with parent images updated only
+                    ' A leaf is counted from its Checked property or its "checked1" image, with parent images updated only
                     ' when domain selection is allowed.
                     If lv_Notesel.GetNodeCount(False) = 0 Then
                         If gobjReportInfo.AllowDomainSelection = True Then
                             NtfsSecurityReports.ReportHelpers.SetParentNodeChkImage(lv_Notesel)
                         End If
-                        If (lv_Notesel.Checked) Then
+                        If (lv_Notesel.Checked) Or lv_Notesel.ImageKey = "checked1" Then
                             _checkedCount = _checkedCount + 1
                         Else
                             _checkedCount = _checkedCount - 1
@@ -319,7 +319,8 @@ Partial Public Class frmPermissionsModifier
                         End If
 
 
-                        If lv_Notesel.Checked Then
+                        lv_Count = CShort(lv_Notesel.GetNodeCount(False))
+                        If lv_Notesel.Checked Or lv_Notesel.ImageKey = "checked1" Then
                             _checkedCount = _checkedCount + lv_Count
                         Else
                             _checkedCount = _checkedCount - lv_Count
