@@ -275,7 +275,7 @@ Partial Public Class frmPermissionsModifier
     ''' on the current cell.
     ''' </summary>
     Private Sub grd_Advancedpermissioncheck(ByVal sender As Object, ByVal e As KeyEventArgs)
-        If (e.KeyCode = Keys.Space) Then
+        If (e.KeyCode = Keys.Space AndAlso Me.RightsGrid.CurrentCell IsNot Nothing) Then
             ' Unlike the click handler, the key path acts only on the two icon columns.
             If (Me.RightsGrid.CurrentCell.ColumnIndex = 1 Or Me.RightsGrid.CurrentCell.ColumnIndex = 2) Then
                 Dim Selectedrowindex As Integer = Me.RightsGrid.CurrentCell.RowIndex
