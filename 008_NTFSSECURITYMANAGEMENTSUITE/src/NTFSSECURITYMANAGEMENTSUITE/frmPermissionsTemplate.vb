@@ -931,26 +931,32 @@ lblError:
                 If String.Equals(lStrReportCategory, "Grant", StringComparison.InvariantCultureIgnoreCase) Then
                     rfrmReportDetails.LoadSearchSummaryforGrant(lStrSearchName)
                     rfrmReportDetails.ShowDialog()
+                    rfrmReportDetails.Dispose()
                     rfrmReportDetails = Nothing
                 ElseIf String.Equals(lStrReportCategory, "Copy", StringComparison.InvariantCultureIgnoreCase) Then
                     rfrmReportDetails.LoadSearchSummaryforCopy(lStrSearchName)
                     rfrmReportDetails.ShowDialog()
+                    rfrmReportDetails.Dispose()
                     rfrmReportDetails = Nothing
                 ElseIf String.Equals(lStrReportCategory, "Replace", StringComparison.InvariantCultureIgnoreCase) Then
                     rfrmReportDetails.LoadSearchSummaryforReplace(lStrSearchName)
                     rfrmReportDetails.ShowDialog()
+                    rfrmReportDetails.Dispose()
                     rfrmReportDetails = Nothing
                 ElseIf String.Equals(lStrReportCategory, "ApplyCAP", StringComparison.InvariantCultureIgnoreCase) Then
                     rfrmReportDetails.LoadSearchSummaryforApplyCAP(lStrSearchName)
                     rfrmReportDetails.ShowDialog()
+                    rfrmReportDetails.Dispose()
                     rfrmReportDetails = Nothing
                 ElseIf String.Equals(lStrReportCategory, "RevokeCAP", StringComparison.InvariantCultureIgnoreCase) Then
                     rfrmReportDetails.LoadSearchSummaryforRevokeCAP(lStrSearchName)
                     rfrmReportDetails.ShowDialog()
+                    rfrmReportDetails.Dispose()
                     rfrmReportDetails = Nothing
                 Else
                     rfrmReportDetails.LoadSearchSummaryforRevoke(lStrSearchName)
                     rfrmReportDetails.ShowDialog()
+                    rfrmReportDetails.Dispose()
                     rfrmReportDetails = Nothing
                 End If
             Else
@@ -997,6 +1003,7 @@ lblError:
             DlgReportDetail.LoadAppliedpermissionDetailsforGrant(SearchName, SharedFolderList, SelectedAccounts, ApplyPermissions, SelectedAceTypes, SelectedApplyonto, ReportKey)
             DlgReportDetail.lus.Visible = True
             DlgReportDetail.ShowDialog()
+            DlgReportDetail.Dispose()
             DlgReportDetail = Nothing
         Catch ex As Exception
             ' Catch all kinds of exceptions here and log errors.
@@ -1013,6 +1020,7 @@ lblError:
             DlgReportDetail.LoadAppliedpermissionDetailforCopyAccount(SearchName, SharedFolderList, SelectedReplaceAccounts, SelectedAccounts, ApplyPermissions, SelectedAceTypes, SelectedApplyonto, ReportKey, SelectedOptions, IsReplaceexistingentry, SelectedAceTypeList)
             DlgReportDetail.lus.Visible = True
             DlgReportDetail.ShowDialog()
+            DlgReportDetail.Dispose()
             DlgReportDetail = Nothing
         Catch ex As Exception
             ' Catch all kinds of exceptions here and log errors.
@@ -1028,6 +1036,7 @@ lblError:
             DlgReportDetail.loadAppliedpermissionDetailforRevoke(SearchName, SharedFolderList, SelectedAccounts, ApplyPermissions, SelectedAceTypeList, SelectedApplyonto, ReportKey, OrphanedSID, SelectedAceTypes, ReplacePermissionsEntries)
             DlgReportDetail.lus.Visible = True
             DlgReportDetail.ShowDialog()
+            DlgReportDetail.Dispose()
             DlgReportDetail = Nothing
         Catch ex As Exception
             ' Catch all kinds of exceptions here and log errors.
@@ -1241,6 +1250,7 @@ lblError:
             DlgReportDetail.LoadAppliedpermissionDetailsforCopy(SearchName, SharedFolderList, TargetFolderlist, ListviewObject, ReportKey)
             DlgReportDetail.lus.Visible = True
             DlgReportDetail.ShowDialog()
+            DlgReportDetail.Dispose()
             DlgReportDetail = Nothing
 
 
