@@ -339,7 +339,7 @@ Partial Public Class frmPowerSearchWizard
         End If
         For Each node In root.Nodes
             CollectCheckedNodes(node, IsNodePresent)
-            If IsNodePresent Then
+            If node.Checked Then
                 Dim Value As String = node.Text
                 If Value.StartsWith("b", StringComparison.InvariantCultureIgnoreCase) Then
                     If Not BasicPermissions.Contains(Value) Then
