@@ -107,9 +107,9 @@ Partial Public Class frmPowerSearchWizard
                     ' A node whose text matches but whose Tag is Nothing throws here. The Catch
                     ' logs it and the scan stops.
                     If Not NodeTag.StartsWith(itemTag) Then
-                        ' A top node whose text matches but whose Tag is of another category ends
-                        ' the whole scan, so later top nodes and their children are not searched.
-                        Exit For
+                        ' A top node whose text matches but whose Tag is of another category is
+                        ' not checked; its children and later top nodes are still searched.
+                        SelectSubNodePermissions(TopNode, ItemToSelect, itemTag)
                     Else
                         ' Setting Checked raises the tree's BeforeCheck and AfterCheck events, so
                         ' any handlers run once for each node selected.
