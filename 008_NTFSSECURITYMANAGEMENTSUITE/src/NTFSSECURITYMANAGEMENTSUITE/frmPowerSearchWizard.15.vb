@@ -70,7 +70,7 @@ LEH:
             rs = Nothing
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ReportHelpers.CloseRecordsetEx(rs)
-            ReportHelpers.CloseDBConnectionEx(objSqlConn)
+            ReportHelpers.CloseDBConnectionEx(RPT_CN)
             objSqlCommand = Nothing
         End If
     End Sub
@@ -131,7 +131,7 @@ LEH:
                         ' existing one
                         oSFInfo.IncludeSubFolders = rsShares("Include subFolders").Value
                         oSFInfo.SubFolderLevel = rsShares("Folder Level").Value
-                        SetIncludeSubFolders(objSharesGrid.Rows(CInt(LCase(strSharedFolderName))), strSharedFolderName, rsShares("Include subfolders").Value, rsShares("Folder Level").Value, colSharesAndInfo)
+                        SetIncludeSubFolders(FindSharedFolderRow(objSharesGrid, oSFInfo.SharedFolderName & strAdminPrivShareName), strSharedFolderName, rsShares("Include subfolders").Value, rsShares("Folder Level").Value, colSharesAndInfo)
                     Else
                         ' not added yet
                         oSFInfo = New SharedFolderInfo
@@ -197,6 +197,13 @@ LEH:
 
         Cursor.Current = Cursors.Default
     End Sub
+
+    Private Function FindSharedFolderRow(ByVal objGrid As DataGridView, ByVal strCellText As String) As DataGridViewRow
+        For Each objRow As DataGridViewRow In objGrid.Rows
+            If LCase(CStr(objRow.Cells(0).Value)) = LCase(strCellText) Then Return objRow
+        Next
+        Return Nothing
+    End Function
 
 End Class
 End Namespace
