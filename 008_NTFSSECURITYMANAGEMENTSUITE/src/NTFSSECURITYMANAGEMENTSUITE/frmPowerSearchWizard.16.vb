@@ -91,6 +91,12 @@ Partial Public Class frmPowerSearchWizard
         Catch objException As Exception
             ' On failure the ByRef outputs keep whatever the rows read so far set.
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmPowerSearchWizard", "LoadSelectedProfileForObjectEnum")
+            If objADORS IsNot Nothing AndAlso objADORS.State <> 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then ReportHelpers.CloseRecordset(objADORS, True) Else ReportHelpers.CloseRecordsetEx(objADORS)
+            End If
+            If objADOConn IsNot Nothing AndAlso objADOConn.State <> 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then ReportHelpers.CloseConnection(objADOConn) Else ReportHelpers.CloseDBConnectionEx(objADOConn)
+            End If
         End Try
     End Sub
 
@@ -170,6 +176,12 @@ Partial Public Class frmPowerSearchWizard
 
         Catch excep As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmPowerSearchWizard", "IsValidSearchReport")
+            If objADORs IsNot Nothing AndAlso objADORs.State <> 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then ReportHelpers.CloseRecordset(objADORs, True) Else ReportHelpers.CloseRecordsetEx(objADORs)
+            End If
+            If objADOConn IsNot Nothing AndAlso objADOConn.State <> 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then ReportHelpers.CloseConnection(objADOConn) Else ReportHelpers.CloseDBConnectionEx(objADOConn)
+            End If
         End Try
         Return blnResult
     End Function
