@@ -25,11 +25,14 @@ Partial Public Class frmPowerSearchWizard
                 ' Tab 0 holds the server tree; any other tab means the scan profile tree.
                 CollectSelectedUsers(IIf(frmAccLoadDlg.FileServerTabs.SelectedIndex = 0, frmAccLoadDlg.tvwUserListServers, frmAccLoadDlg.ScanProfilesTree), False, False)
             End If
+            frmAccLoadDlg.Dispose()
             frmAccLoadDlg = Nothing
             ' Runs whether the dialog returned OK or not.
             ResetFilterState()
         Catch ex As Exception
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmPowerSearchWizard", "cmdBrowse_Click_Click")
+        Finally
+            If frmAccLoadDlg IsNot Nothing Then frmAccLoadDlg.Dispose()
         End Try
     End Sub
 
@@ -314,7 +317,7 @@ Partial Public Class frmPowerSearchWizard
                     If Not NotePresent Is Nothing Then
                         stTag = String.Empty
                         stTag = NotePresent.Tag
-                        If blnCollect And Not String.IsNullOrEmpty(stTag) Then
+                        If blnCollect And Not String.IsNullOrEmpty(stTag) And (NotePresent.ImageKey = "checked1") Then
                             If stTag.StartsWith("*$^&@") Then
                                 sfi = New SharedFolderInfo
                                 sfi.SharedFolderName = NotePresent.Text
