@@ -423,11 +423,11 @@ Partial Public Class frmPowerSearchWizard
                 End If
                 If trvNode.ImageKey = "checked1" And Not (trvNode.Tag = "server" Or trvNode.Tag = "scanserver") Then
                     strToolTip = trvNode.Tag
-                    strTagText1 = strToolTip.Replace("*$^&@", "").Trim()
+                    strTagText1 = If(strToolTip, String.Empty).Replace("*$^&@", "").Trim()
                     If blnIsCanelled = False Then
                         If Not String.IsNullOrEmpty(strToolTip) Then
                             If strToolTip.StartsWith("*$^&@") Then
-                                AddCollectedUsersToListview(GridFolderList, trvNode.Text, strTagText1, trvNode.Parent.Text)
+                                AddCollectedUsersToListview(GridFolderList, trvNode.Text, strTagText1, If(trvNode.Parent Is Nothing, "", trvNode.Parent.Text))
                             End If
                         End If
                     End If
@@ -464,11 +464,11 @@ Partial Public Class frmPowerSearchWizard
             If PresentNode.ImageKey = "checked1" And Not (PresentNode.Tag = "server" Or PresentNode.Tag = "scanserver") Then
                 strToolTip = PresentNode.Tag
             End If
-            strTagText1 = strToolTip.Replace("*$^&@", "").Trim()
+            strTagText1 = If(strToolTip, String.Empty).Replace("*$^&@", "").Trim()
             If blnIsCancelled = False Then
                 If Not String.IsNullOrEmpty(strToolTip) Then
                     If strToolTip.StartsWith("*$^&@") Then
-                        AddCollectedUsersToListview(GridFolderList, PresentNode.Text, strTagText1, PresentNode.Parent.Text)
+                        AddCollectedUsersToListview(GridFolderList, PresentNode.Text, strTagText1, If(PresentNode.Parent Is Nothing, "", PresentNode.Parent.Text))
                     ElseIf Not blnIsCancelled Then
                         If Not String.IsNullOrEmpty(strToolTip) Then
                             ' Only reached when the tag lacks the marker prefix. The profile's
