@@ -50,6 +50,7 @@ Partial Public Class frmPowerSearchWizard
     Friend WithEvents GridAccountList As System.Windows.Forms.DataGridView
 
     Private WithEvents mobjProcessingDialog As NtfsSecurityReports.ProgressDialogController
+    Private _loadFailed As Boolean
 
     ''' <summary>
     ''' "DACL", "SACL" and "ACL" pick the step texts and step checks. Any other value gets neither.
@@ -331,7 +332,7 @@ Partial Public Class frmPowerSearchWizard
     ''' ahead, and answering No cancels it.
     ''' </summary>
     Private Sub OnFormClosingConfirm(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        If _reportSelection.IsDialogCancelled Then
+        If _reportSelection.IsDialogCancelled AndAlso Not _loadFailed Then
             Dim result As System.Windows.Forms.DialogResult = MessageBox.Show("Are you sure you want to close the Power Search Wizard?", mVariables.GStr_MsgCap, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
             If result = System.Windows.Forms.DialogResult.No Then
                 e.Cancel = True
@@ -460,6 +461,10 @@ Partial Public Class frmPowerSearchWizard
             SaveButton.Enabled = GridFolderList.Rows.Count > 0
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmPowerSearchWizard", "frmPowerSearch_Load")
+            _loadFailed = True
+            MessageBox.Show("The Power Search Wizard could not be opened." & vbCrLf & ex.Message, mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
+            Me.Close()
         End Try
     End Sub
 End Class
