@@ -318,6 +318,7 @@ Partial Public Class frmPowerSearchWizard
             Me.SearchEndStringlist = FolderSearchPattern.SearchEndStringList
 
 
+            FolderSearchPattern.Dispose()
             FolderSearchPattern = Nothing
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmPowerSearchWizard", "btnSearchPattern_Click")
@@ -395,6 +396,20 @@ Partial Public Class frmPowerSearchWizard
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmPowerSearchWizard", "SavePowerSearchFolderSearchoption")
+            If IsWbkQueryOpen Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    Call ReportHelpers.CloseRecordset(rsSavePowerSearchFolderSearchoption, True)
+                Else
+                    Call ReportHelpers.CloseRecordsetEx(rsSavePowerSearchFolderSearchoption)
+                End If
+            End If
+            If IsConnectionOpen Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    Call ReportHelpers.CloseConnection(CnSavePowerSearchFolderSearchoption)
+                Else
+                    ReportHelpers.CloseDBConnectionEx(CnSavePowerSearchFolderSearchoption)
+                End If
+            End If
         End Try
     End Sub
 
