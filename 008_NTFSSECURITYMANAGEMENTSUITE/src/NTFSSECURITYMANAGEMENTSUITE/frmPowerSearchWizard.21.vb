@@ -124,6 +124,7 @@ Partial Public Class frmPowerSearchWizard
 
             End If
 
+            frmCDL.Dispose()
             frmCDL = Nothing
 
             ' Runs whether the dialog was confirmed or cancelled.
@@ -273,8 +274,8 @@ Partial Public Class frmPowerSearchWizard
 
     ''' <summary>
     ''' Loads the account-filter options saved under ReportName into the ByRef arguments. Only the
-    ''' first matching row is read. If no row matches, reading a field at end of file raises an
-    ''' error that the Catch logs, and the arguments keep the values they came in with.
+    ''' first matching row is read. If no row matches, no field is read and the arguments keep the
+    ''' values they came in with.
     ''' </summary>
     Public Sub GetSelectedExactAccountlist(ByVal ReportName As String, ByRef AllAccount As String, ByRef AccountType As String, ByRef SelectAccount As String, ByRef onlyUsers As String, ByRef onlyGroup As String, ByRef ExactAccount As String, ByRef NotExactAccount As String, ByRef ShowExactAccount As String, ByRef ReportID As String)
 
@@ -313,7 +314,7 @@ Partial Public Class frmPowerSearchWizard
                 If blnRes Then
                     Err.Clear()
 
-                    If Err.Number = 0 Then
+                    If Err.Number = 0 AndAlso Not oRs.EOF Then
                         AllAccount = oRs("All Account").value.ToString
                         AccountType = oRs("Account Type").value.ToString
                         SelectAccount = oRs("Select Account").value.ToString
@@ -383,7 +384,7 @@ Partial Public Class frmPowerSearchWizard
         End Select
 
         'Init
-        If Not String.IsNullOrWhiteSpace(Me.CustomFields) Then
+        If Not String.IsNullOrWhiteSpace(strReportFields) Then
             Fields.Clear()
             ' Each entry is trimmed and stripped of its brackets. For example, " [Owner]" becomes
             ' "[Owner]" and then "Owner". "[Full Path]" becomes "Full Path".
