@@ -80,6 +80,7 @@ Partial Public Class frmPowerSearchWizard
                             ' refreshes the button states.
                             If NtfsSecurityReports.ReportHelpers.ListItemPresentBR(GridFolderList, strSharePath) Then
                                 MsgBox("The specified share/folder UNC path already exists in the list.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, GStr_MsgCap)
+                                _frmShareSelection.Dispose()
                                 Exit Sub
                             End If
                             AddShareRow(GridFolderList, strSharePath, _selectedShares, _frmShareSelection.DomainName)
@@ -105,6 +106,7 @@ Partial Public Class frmPowerSearchWizard
                         objStatusUpdater.StartProcess(Nothing, "CollectSelectedShares", Nothing)
                     End If
                 End If
+                _frmShareSelection.Dispose()
                 _frmShareSelection = Nothing
                 UpdateButtonStates()
             End If
@@ -180,6 +182,7 @@ Partial Public Class frmPowerSearchWizard
                     End If
 
                 End If
+                _frmUserSelection.Dispose()
                 _frmUserSelection = Nothing
             End If
         Catch ex As Exception
@@ -244,6 +247,7 @@ Partial Public Class frmPowerSearchWizard
                         objStatusUpdater.StartProcess(Nothing, "CollectSelectedUsersForACL", Nothing)
                     End If
                 End If
+                _frmUserSelection.Dispose()
                 _frmUserSelection = Nothing
             End If
         Catch ex As Exception
@@ -496,7 +500,7 @@ Partial Public Class frmPowerSearchWizard
                             If _accountsByServer.ContainsKey(nodeTree.Text) = False Then
                                 listOulist = New List(Of String)
                                 listOulist.Add(fqdnStr)
-                                listOulist.Add(nodeTree.Parent.Text)
+                                listOulist.Add(If(nodeTree.Parent Is Nothing, String.Empty, nodeTree.Parent.Text))
                                 _accountsByServer.Add(nodeTree.Text, listOulist)
                             End If
                         End If
