@@ -239,7 +239,7 @@ Partial Public Class frmPowerSearchWizard
                             ' The text must be a UNC path such as "\\srv01\docs": Mid starts at 3
                             ' and InStr finds "\" at 8, so the length is 5 and the result is
                             ' "srv01".
-                            strServerName = Mid(objlist.Items.Item(j).Text, 3, InStr(3, objlist.Items.Item(j).Text, "\", CompareMethod.Binary) - 3)
+                            strServerName = Mid(objlist.Items.Item(j).Text & "\", 3, InStr(3, objlist.Items.Item(j).Text & "\", "\", CompareMethod.Binary) - 3)
                             ' The domain name is carried in the item's ImageKey, not in its text.
                             strDomainName = objlist.Items.Item(j).ImageKey
                             ReportTableRecordset("ServerName") = strServerName
@@ -303,9 +303,8 @@ Partial Public Class frmPowerSearchWizard
             ' The DACL search takes its accounts from GridAccountList, while SACL and ACL take
             ' them from GridSearchResults.
             For Each objupregvaluenode In GridAccountList.Rows
-                ' Every first cell must hold a string. Trim on an empty cell raises an error that
-                ' ends this method through PROC_ERR.
-                If Not String.IsNullOrEmpty(objupregvaluenode.Cells(0).Value.Trim) Then
+                ' An empty first cell is read as an empty string and skipped.
+                If Not String.IsNullOrEmpty(Convert.ToString(objupregvaluenode.Cells(0).Value).Trim) Then
                     If objupregvaluenode.Cells(0).Value = "Click here to add user or group accounts" Then
                     Else
                         ' Names are compared after trimming with a case-sensitive match, so
