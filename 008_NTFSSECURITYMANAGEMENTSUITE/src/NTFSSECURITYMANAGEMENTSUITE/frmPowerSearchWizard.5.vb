@@ -613,7 +613,7 @@ Partial Public Class frmPowerSearchWizard
 
         nd = e.Node
         ' The status text is shown only while DoEvents repaints, then cleared.
-        If nd.FirstNode.ImageKey = "torch" Then
+        If nd.FirstNode IsNot Nothing AndAlso nd.FirstNode.ImageKey = "torch" Then
             MainForm.msg.Text = "Searching servers in '" & nd.Text & "' domain..."
             Application.DoEvents()
             MainForm.msg.Text = ""
