@@ -326,9 +326,10 @@ Partial Class frmPowerSearchWizard
             End If
             Exit Sub
         Catch Ex As Exception
-            ' Errors are only logged and not rethrown, so the caller cannot tell a failed save
-            ' from a successful one.
+            ' Errors are logged and then rethrown, so the caller can tell a failed save from a
+            ' successful one.
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmPowerSearchWizard", "SaveSearch")
+            Throw
         End Try
     End Sub
 
