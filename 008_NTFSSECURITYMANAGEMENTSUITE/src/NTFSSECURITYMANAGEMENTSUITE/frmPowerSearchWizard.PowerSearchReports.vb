@@ -118,7 +118,6 @@ Partial Public Class frmPowerSearchWizard
                                 Else
                                     subFolderLevel = DataGridView.Rows(intLoop).Cells(2).Value
                                 End If
-                                subFolderLevel = 0
                             End If
                         End If
                         RsSharedFoldersList.AddNew()
@@ -287,12 +286,15 @@ L1:
             End If
             If blnIsDBOpened Then
                 ' When no rows match the old name, the update changes nothing and raises no error.
-                CnMain.Execute(strSQL)
-                If ADConnectionManager.BackEndDatabase = 0 Then
-                    ReportHelpers.CloseConnection(CnMain)
-                Else
-                    ReportHelpers.CloseDBConnectionEx(CnMain)
-                End If
+                Try
+                    CnMain.Execute(strSQL)
+                Finally
+                    If ADConnectionManager.BackEndDatabase = 0 Then
+                        ReportHelpers.CloseConnection(CnMain)
+                    Else
+                        ReportHelpers.CloseDBConnectionEx(CnMain)
+                    End If
+                End Try
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmPowerSearchWizard", "UpdateServersForSearchReports")
@@ -321,12 +323,15 @@ L1:
             End If
 
             If blnIsDBOpened Then
-                CnMain.Execute(strSQL)
-                If ADConnectionManager.BackEndDatabase = 0 Then
-                    ReportHelpers.CloseConnection(CnMain)
-                Else
-                    ReportHelpers.CloseDBConnectionEx(CnMain)
-                End If
+                Try
+                    CnMain.Execute(strSQL)
+                Finally
+                    If ADConnectionManager.BackEndDatabase = 0 Then
+                        ReportHelpers.CloseConnection(CnMain)
+                    Else
+                        ReportHelpers.CloseDBConnectionEx(CnMain)
+                    End If
+                End Try
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmPowerSearchWizard", "UpdateHostSettingsForSearchReports")
@@ -360,6 +365,7 @@ L1:
                 blnIsDBOpened = ReportHelpers.OpenDBConnectionEx(CnPerm, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If blnIsDBOpened Then
+                Try
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     RsPerm = CreateObject("ADODB.Recordset")
                     blnHasRecords = ReportHelpers.OpenRecordSet(RsPerm, "Select * from [" & strTableName & "] where 1=2",
@@ -373,6 +379,7 @@ L1:
                 If blnHasRecords Then
                     ' When the list is Nothing, For Each throws after the delete has run. The
                     ' exception is logged below, and the task keeps no rows.
+                    Try
                     For Each Name In StrListOfPrivilege
                         Err.Clear()
                         If Err.Number = 0 Then
@@ -384,19 +391,23 @@ L1:
                             RsPerm.Update()
                         End If
                     Next
+                    Finally
 
                     If ADConnectionManager.BackEndDatabase = 0 Then
                         ReportHelpers.CloseRecordset(RsPerm, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(RsPerm)
                     End If
+                    End Try
 
                 End If
+                Finally
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     ReportHelpers.CloseConnection(CnPerm)
                 Else
                     ReportHelpers.CloseDBConnectionEx(CnPerm)
                 End If
+                End Try
             End If
 
 
