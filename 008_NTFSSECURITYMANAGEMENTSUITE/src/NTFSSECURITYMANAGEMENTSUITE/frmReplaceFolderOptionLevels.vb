@@ -32,6 +32,7 @@ Public Class frmReplaceFolderOptionLevels
                     ' Clearing the other flags keeps exactly one mode flag True for the caller.
                     ReplaceafterNlevel = True
                     Subfolderlevel = CInt(UDApplyafter.Value)
+                    ReplaceSuffix = AfterLevelSuffixLabel.Text
                     ReplaceonNlevel = False
                     ReplaceUptoNlevel = False
                     ReplaceLeafNodes = False
@@ -46,6 +47,7 @@ Public Class frmReplaceFolderOptionLevels
                     ' Clearing the other flags keeps exactly one mode flag True for the caller.
                     ReplaceUptoNlevel = True
                     Subfolderlevel = CInt(UDApplyUpto.Value)
+                    ReplaceSuffix = UptoLevelSuffixLabel.Text
                     ReplaceafterNlevel = False
                     ReplaceonNlevel = False
                     ReplaceLeafNodes = False
@@ -59,6 +61,7 @@ Public Class frmReplaceFolderOptionLevels
                     ' Clearing the other flags keeps exactly one mode flag True for the caller.
                     ReplaceonNlevel = True
                     Subfolderlevel = CInt(UDApplyOnlyon.Value)
+                    ReplaceSuffix = OnLevelSuffixLabel.Text
                     ReplaceUptoNlevel = False
                     ReplaceafterNlevel = False
                     ReplaceLeafNodes = False
@@ -68,6 +71,7 @@ Public Class frmReplaceFolderOptionLevels
                 ReplaceLeafNodes = True
                 ReplaceonNlevel = False
                 Subfolderlevel = 0
+                ReplaceSuffix = String.Empty
                 ReplaceUptoNlevel = False
                 ReplaceafterNlevel = False
             Else
@@ -196,8 +200,8 @@ Public Class frmReplaceFolderOptionLevels
         Else
             OnLevelSuffixLabel.Text = "th"
         End If
-        ' ReplaceSuffix holds the suffix of whichever spin box changed last, which need not be the
-        ' option that is checked.
+        ' ReplaceSuffix holds the suffix of whichever spin box changed last, until OK sets it to the
+        ' checked option's suffix.
         ReplaceSuffix = OnLevelSuffixLabel.Text
     End Sub
 
@@ -222,8 +226,8 @@ Public Class frmReplaceFolderOptionLevels
         Else
             AfterLevelSuffixLabel.Text = "th"
         End If
-        ' ReplaceSuffix holds the suffix of whichever spin box changed last, which need not be the
-        ' option that is checked.
+        ' ReplaceSuffix holds the suffix of whichever spin box changed last, until OK sets it to the
+        ' checked option's suffix.
         ReplaceSuffix = AfterLevelSuffixLabel.Text
     End Sub
 
@@ -248,8 +252,8 @@ Public Class frmReplaceFolderOptionLevels
         Else
             UptoLevelSuffixLabel.Text = "th"
         End If
-        ' ReplaceSuffix holds the suffix of whichever spin box changed last, which need not be the
-        ' option that is checked.
+        ' ReplaceSuffix holds the suffix of whichever spin box changed last, until OK sets it to the
+        ' checked option's suffix.
         ReplaceSuffix = UptoLevelSuffixLabel.Text
     End Sub
 
