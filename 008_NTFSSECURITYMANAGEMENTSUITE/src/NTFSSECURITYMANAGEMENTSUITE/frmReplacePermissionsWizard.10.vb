@@ -35,6 +35,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                 End If
 
                 If bCheck1 Then
+                    Try
                     If ADConnectionManager.BackEndDatabase = 0 Then
                         rs = CreateObject("ADODB.Recordset")
                         ' "where 1=2" returns no rows but still gives the recordset the table's
@@ -45,6 +46,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                     End If
 
                     If bCheck1 Then
+                        Try
                         ' Check box states are stored as "Y" or "N" text.
                         strRFROMUPTO = IIf(vChkReplaceFromUpto, "Y", "N")
                         strRFROMONLYON = IIf(vChkReplaceFromOnlyon, "Y", "N")
@@ -65,6 +67,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                             rs("ReplaceSuffix") = FieldValue1
                             rs.Update()
                         End If
+                        Finally
                         ' The recordset is closed before its connection, each with the helper that
                         ' matches the active back end.
                         If ADConnectionManager.BackEndDatabase = 0 Then
@@ -72,12 +75,15 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                         Else
                             ReportHelpers.CloseRecordsetEx(rs)
                         End If
+                        End Try
                     End If
+                    Finally
                     If ADConnectionManager.BackEndDatabase = 0 Then
                         ReportHelpers.CloseConnection(cn)
                     Else
                         ReportHelpers.CloseDBConnectionEx(cn)
                     End If
+                    End Try
                 End If
             Catch ex As Exception
                 ' Err carries the caught exception's number and description, because VB fills Err
@@ -161,6 +167,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                 End If
 
                 If bCheck1 Then
+                    Try
                     If ADConnectionManager.BackEndDatabase = 0 Then
                         rs = CreateObject("ADODB.Recordset")
                         ' Only TaskName is selected, since it is the only field rewritten.
@@ -170,6 +177,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                     End If
 
                     If bcheck Then
+                        Try
                         ' Rows are renamed and saved one at a time. If none match, the loop does
                         ' not run. If an Update fails partway, the rows already saved keep the new
                         ' name and the rest keep the old one.
@@ -178,17 +186,21 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                             rs.Update()
                             rs.MoveNext()
                         Loop
+                        Finally
                         If ADConnectionManager.BackEndDatabase = 0 Then
                             ReportHelpers.CloseRecordset(rs, True)
                         Else
                             ReportHelpers.CloseRecordsetEx(rs)
                         End If
+                        End Try
                     End If
+                    Finally
                     If ADConnectionManager.BackEndDatabase = 0 Then
                         ReportHelpers.CloseConnection(cn)
                     Else
                         ReportHelpers.CloseDBConnectionEx(cn)
                     End If
+                    End Try
                 End If
             Catch ex As Exception
                 mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmReplacePermissionWizard", "UpdateHostSettingsForSearchReports")
@@ -220,12 +232,15 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                 ' SQLStr is only built for BackEndDatabase 0 or 1. For any other value bCheck1
                 ' stays False, so the empty statement never runs.
                 If bCheck1 Then
+                    Try
                     cn.Execute(SQLStr)
+                    Finally
                     If ADConnectionManager.BackEndDatabase = 0 Then
                         ReportHelpers.CloseConnection(cn)
                     Else
                         ReportHelpers.CloseDBConnectionEx(cn)
                     End If
+                    End Try
                 End If
             Catch ex As Exception
                 mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmReplacePermissionWizard", "UpdateHostSettingsForSearchReports")
@@ -309,12 +324,15 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
 
                 If bCheck1 Then
 
+                    Try
                     cn.Execute(SQLStr)
+                    Finally
                     If ADConnectionManager.BackEndDatabase = 0 Then
                         ReportHelpers.CloseConnection(cn)
                     Else
                         ReportHelpers.CloseDBConnectionEx(cn)
                     End If
+                    End Try
                 End If
             Catch ex As Exception
                 mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmReplacePermissionWizard", "UpdateServersForSearchReports")
