@@ -74,6 +74,7 @@ Partial Public Class frmReplacePermissionsWizard
             ' Any exception ends the save here and is only logged; the caller is not told whether
             ' the row was written.
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmReplacePermissionWizard", "SaveReportDetails")
+            CloseOpenHandles(AddApp, CreateApp)
         End Try
 
     End Sub
@@ -135,6 +136,7 @@ Partial Public Class frmReplacePermissionsWizard
             End If
         Catch ex As Exception
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmReplacePermissionWizard", "SaveSelectedApplyontoOption")
+            CloseOpenHandles(AddApp, CreateApp)
         End Try
     End Sub
 
@@ -193,6 +195,7 @@ Partial Public Class frmReplacePermissionsWizard
             End If
         Catch ex As Exception
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmReplacePermissionWizard", "SaveSelectedAdvancedPermissions")
+            CloseOpenHandles(AddApp, CreateApp)
         End Try
 
     End Sub
@@ -345,7 +348,7 @@ Cleanup:
         ElseIf (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1) Then
 
             ReportHelpers.CloseRecordsetEx(AddApp)
-            ReportHelpers.CloseDBConnectionEx(objSqlConnection)
+            If Not (CreateApp Is Nothing) Then ReportHelpers.CloseDBConnectionEx(CreateApp)
             cmdSQLCommand = Nothing
             objSqlConnection = Nothing
 
@@ -393,6 +396,27 @@ Cleanup:
         End Try
         Return objSelectedApplyonto
     End Function
+
+    Private Sub CloseOpenHandles(ByRef AddApp As Object, ByRef CreateApp As Object)
+        ' Runs inside a Catch, so a failing close must not throw out of it.
+        On Error Resume Next
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If Not (AddApp Is Nothing) Then
+                If (AddApp.State) Then
+                    If (AddApp.EditMode <> 0) Then AddApp.CancelUpdate()
+                    AddApp.Close()
+                End If
+            End If
+            If Not (CreateApp Is Nothing) Then
+                If (CreateApp.State) Then CreateApp.Close()
+            End If
+        Else
+            ReportHelpers.CloseRecordsetEx(AddApp)
+            If Not (CreateApp Is Nothing) Then ReportHelpers.CloseDBConnectionEx(CreateApp)
+        End If
+        AddApp = Nothing
+        CreateApp = Nothing
+    End Sub
 
 End Class
 End Namespace
