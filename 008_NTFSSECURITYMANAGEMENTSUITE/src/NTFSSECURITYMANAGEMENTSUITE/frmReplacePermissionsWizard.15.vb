@@ -218,6 +218,13 @@ Partial Public Class frmReplacePermissionsWizard
         Catch ex As Exception
             ' Failures are logged and swallowed, and the caller gets no error.
             Call mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmReplacePermissionWizard", "AddAccountProfileToDBUserEnumeration")
+            If ADConnectionManager.BackEndDatabase = 0 Then
+                Call ReportHelpers.CloseRecordset(objRecordSet, True)
+                Call ReportHelpers.CloseConnection(objConnection)
+            Else
+                Call ReportHelpers.CloseRecordsetEx(objRecordSet)
+                Call ReportHelpers.CloseDBConnectionEx(objConnection)
+            End If
         End Try
     End Sub
     ''' <summary>
@@ -286,6 +293,13 @@ Partial Public Class frmReplacePermissionsWizard
             End If
         Catch ex As Exception
             Call mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmReplacePermissionWizard", "AddHostsForPermissionsReportsInDBInteractiveScanProfile")
+            If (ADConnectionManager.BackEndDatabase = 0) Then
+                Call ReportHelpers.CloseRecordset(objRecordSet, True)
+                Call ReportHelpers.CloseConnection(objConnection)
+            Else
+                Call ReportHelpers.CloseRecordsetEx(objRecordSet)
+                Call ReportHelpers.CloseDBConnectionEx(objConnection)
+            End If
         End Try
     End Sub
     ''' <summary>
@@ -455,9 +469,8 @@ CatchException:
             mobjProcessingDialog.SetReportDescription("Processing """ & _importFilePath & """. Please wait...")
 
             bItemAdded = ImportUNCFolderPathListFromFile(_importFilePath)
+            mobjProcessingDialog.CloseDialog()
         End If
-
-        mobjProcessingDialog.CloseDialog()
 
         Call Me.UpdateButtonStates()
 
