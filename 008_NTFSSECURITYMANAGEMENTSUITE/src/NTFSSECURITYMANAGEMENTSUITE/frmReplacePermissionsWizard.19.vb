@@ -370,12 +370,15 @@ Partial Public Class frmReplacePermissionsWizard
                 ' Tab 0 uses the server tree. Any other tab uses the scan profiles tree.
                 CollectSelectedUsers(IIf(objImpUsers.FileServerTabs.SelectedIndex = 0, objImpUsers.tvwUserListServers, objImpUsers.ScanProfilesTree), False, False)
             End If
+            objImpUsers.Dispose()
             objImpUsers = Nothing
 
             PlaceholderStep()
 
         Catch ex As Exception
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmReplacePermissionWizard", "btnBrowsemultiple_Click_Click")
+        Finally
+            If objImpUsers IsNot Nothing Then objImpUsers.Dispose()
         End Try
     End Sub
 
