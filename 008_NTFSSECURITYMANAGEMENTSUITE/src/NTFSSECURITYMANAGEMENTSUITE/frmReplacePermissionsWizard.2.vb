@@ -421,7 +421,7 @@ Partial Public Class frmReplacePermissionsWizard
             Me.Text = "Copy Account Permissions Wizard"
             ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called whatever
             ' the backend is. Only the matching result is passed on.
-            GetFolderPermBuiltinReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Power Search"), StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search")), strPath, blnHideIdenticalPermissions, StartupModule.GObj_DataHandler.GetTableResName("Power Search"))
+            GetFolderPermBuiltinReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Power Search"), StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search")), REPORT_ID, blnHideIdenticalPermissions, StartupModule.GObj_DataHandler.GetTableResName("Power Search"))
             ' Builds a default name from the date and time. Colons are swapped for dots, so a time
             ' of 14:05:09 becomes "14.05.09". The time part follows the current culture's time
             ' format.
