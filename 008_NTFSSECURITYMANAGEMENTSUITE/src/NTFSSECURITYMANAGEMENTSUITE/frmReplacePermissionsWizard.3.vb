@@ -315,8 +315,8 @@ Partial Public Class frmReplacePermissionsWizard
         Dim TargetGrid As DataGridView
         Dim TargetFolder As String
         Dim i As Integer
-        ' Every error in this method is passed over, not logged. Unlike AddSharedFolderToGrid, no
-        ' grid lookup for an existing path is made before adding.
+        ' Every error in this method is passed over, not logged. As in AddSharedFolderToGrid, a
+        ' path already in the grid is not added again.
         On Error Resume Next
 
         If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Evaluation Then
@@ -328,6 +328,7 @@ Partial Public Class frmReplacePermissionsWizard
         Dim SelectedFolders() As String
 
         If sDataGridView Is Nothing Then Exit Sub
+        If ListItemPresentBR(sDataGridView, SharedFolderList) = True Then Exit Sub
 
         Call Err.Clear()
         If SelectedFolders Is Nothing Then
@@ -344,9 +345,8 @@ Partial Public Class frmReplacePermissionsWizard
                 bIncludeSubFolders = objSharedFolder.IncludeSubFolders
                 nSubFolderLevel = objSharedFolder.SubFolderLevel
 
-                ' The collection key is the lower-cased path. Adding the same path again raises a
-                ' duplicate-key error, which On Error Resume Next passes over, so the grid row
-                ' below is still added.
+                ' The collection key is the lower-cased path. A path whose grid row was removed
+                ' is still in the collection; On Error Resume Next passes over that duplicate key.
                 ArraySharedFolders.Add(objSharedFolder, LCase(SharedFolderList))
                 objSharedFolder = Nothing
 
