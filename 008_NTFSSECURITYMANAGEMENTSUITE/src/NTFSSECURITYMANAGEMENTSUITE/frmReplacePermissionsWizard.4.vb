@@ -143,7 +143,10 @@ Partial Public Class frmReplacePermissionsWizard
                 For CurrentRowIndex = 0 To PermissionsGrid.Rows.Count - 1
                     If Not PermissionsGrid.Rows(CurrentRowIndex).Cells(0).Value = "Click here to add shared folder" Then
                         strTarget = PermissionsGrid.Rows(CurrentRowIndex).Cells(0).Value
-                        MakeNormal(CurrentRowIndex & "." & Space(1) & strTarget & vbCrLf, DescriptionTextBox)
+                        ' Counted apart from the row index, since a new wizard's grid starts with the
+                        ' add-folder row and a loaded search's grid does not.
+                        mycount += 1
+                        MakeNormal(mycount & "." & Space(1) & strTarget & vbCrLf, DescriptionTextBox)
                     End If
                 Next
             Else
@@ -292,6 +295,14 @@ Partial Public Class frmReplacePermissionsWizard
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmReplacePermissionWizard", "IsValidSearchReport")
+            Try
+                If ADConnectionManager.BackEndDatabase = 0 Or ADConnectionManager.BackEndDatabase = 1 Then
+                    ReportHelpers.CloseConnection(myConnection)
+                Else
+                    ReportHelpers.CloseDBConnectionEx(myConnection)
+                End If
+            Catch
+            End Try
         End Try
         Return IsValidReport
     End Function
