@@ -155,7 +155,7 @@ Partial Public Class frmReplacePermissionsWizard
 
             ' A row count of exactly one is treated as no folder having been added, so the one row
             ' present here is not counted as a selection.
-            If Me.PermissionsGrid.Rows.Count = 1 Then
+            If Me.PermissionsGrid.Rows.Count = 1 AndAlso Not (Me.ActiveControl IsNot Nothing AndAlso LCase(Me.ActiveControl.Name) = "txtfolderpath" AndAlso Len(Trim(txtFolderPath.Text)) > 0) Then
                 MessageBox.Show("Add at least one shared folder/file", mVariables.GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
@@ -194,8 +194,8 @@ Partial Public Class frmReplacePermissionsWizard
         ' If the user hits Enter after filling the Add Folder, then handle the additional click event
         If Me.ActiveControl IsNot Nothing Then
             ' A non-empty path with focus in the folder box becomes an Add Folder click, and the
-            ' step does not advance. An empty box falls through to the normal move forward. This
-            ' check runs only after the step validations above have passed.
+            ' step does not advance. An empty box falls through to the normal move forward. On
+            ' step 1 the folder count check lets a typed path reach this point.
             If LCase(Me.ActiveControl.Name) = "txtfolderpath" Then
                 If Len(Trim(txtFolderPath.Text)) = 0 Then
                 Else
@@ -230,10 +230,9 @@ ErrorHandler:
         Dim blnHasAdvancedPer As Boolean = False
         For Each tvwTreeNode As TreeNode In trv.Nodes
             If tvwTreeNode.Checked Then
-                ' A checked top-level node with any other text ends the search and returns False,
-                ' without looking deeper.
+                ' A checked top-level node with any other text does not end the search; its
+                ' descendants are still searched below.
                 If Not String.Equals(tvwTreeNode.Text, "Advanced Permissions", StringComparison.InvariantCultureIgnoreCase) Then
-                    Exit For
                 Else
                     blnHasAdvancedPer = True
                     Exit For
