@@ -199,6 +199,7 @@ Partial Public Class frmReplacePermissionsWizard
                     ' computer name instead.
                     For Each strComputer As String In SelectedWk.Keys
                         Dim strWKProfileName As String = String.Empty
+                        SelectedWk.TryGetValue(strComputer, strWKProfileName)
                         ReportHelpers.SaveSelectedServerForAccountEnumeration(strSearchName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"), StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"), "", "", DCOption, strComputer, strWKProfileName)
                     Next
 
@@ -310,6 +311,15 @@ Partial Public Class frmReplacePermissionsWizard
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmReplacePermissionWizard", "SaveReplaceSearchStrings")
+            If blnAdoCn = True Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    If blnRet = True Then ReportHelpers.CloseRecordset(adoRs, True)
+                    ReportHelpers.CloseConnection(adoCn)
+                Else
+                    If blnRet = True Then ReportHelpers.CloseRecordsetEx(adoRs)
+                    ReportHelpers.CloseDBConnectionEx(adoCn)
+                End If
+            End If
         End Try
     End Sub
 
