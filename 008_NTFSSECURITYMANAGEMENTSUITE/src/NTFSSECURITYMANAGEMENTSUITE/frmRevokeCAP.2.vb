@@ -277,6 +277,9 @@ Partial Public Class frmRevokeCAP
             ' Err holds the number and description of the caught exception. The error is logged
             ' and not rethrown, so the dialog stays open.
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokeCAPWizard", "save search")
+            Cursor.Current = Cursors.Default
+            FinishButton.Enabled = True
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
