@@ -19,7 +19,7 @@ Partial Public Class frmRevokeCAP
                     On Error Resume Next
                     If WizardTabs.SelectedTab.Text = "1" Then
                         Dim count As New Object
-                        If PermissionGrid.Rows.Count = 0 Then
+                        If PermissionGrid.Rows.Count <= 1 Then
 
                             NtfsSecurityReports.ReportHelpers.IsInputAlreadyGiven = True
 
@@ -287,9 +287,9 @@ ErrHand:
                             MsgBox("Unable to access """ & strSharedFolder & """", MsgBoxStyle.Exclamation, GStr_MsgCap)
                             Continue For
                         Else
-                            ' The row uses the path and domain name stored in the profile, not the
-                            ' trimmed path or the NetBIOS name looked up above.
-                            AddSharedFolderRow(objListView, item.SharePath, SelectedShares, item.DomainName, blnLimitReached)
+                            ' The row uses the trimmed path and the domain name stored in the
+                            ' profile, not the NetBIOS name looked up above.
+                            AddSharedFolderRow(objListView, strSharedFolder, SelectedShares, item.DomainName, blnLimitReached)
                             If blnLimitReached Then
                                 Exit Sub
                             End If
@@ -338,9 +338,11 @@ ErrHand:
                     bInclude = objCustItem.IncludeSubFolders
                     iLevel = objCustItem.SubFolderLevel
                     ' The collection key is the lowercased path, so two paths that differ only in
-                    ' case get the same key. A duplicate key raises an error, and On Error Resume
-                    ' Next steps over it, so the grid row is still added.
+                    ' case get the same key. A duplicate key raises an error, and then no grid
+                    ' row is added while the grid already lists the path. A removed row leaves
+                    ' its key behind, so adding that path again still adds the row.
                     collNTFSPaths.Add(objCustItem, LCase(strPathName), Nothing, Nothing)
+                    If Err.Number <> 0 AndAlso NtfsSecurityReports.ReportHelpers.ListItemPresentBR(lstListView, strPathName) Then Exit Sub
                     objCustItem = Nothing
                     If lstListView.InvokeRequired Then
                         ' VB lambdas cannot use ByRef parameters, so the grid and path are copied
@@ -376,6 +378,7 @@ ErrHand:
                         bInclude = objCustItem.IncludeSubFolders
                         iLevel = objCustItem.SubFolderLevel
                         collNTFSPaths.Add(objCustItem, LCase(strPathName), Nothing, Nothing)
+                        If Err.Number <> 0 AndAlso NtfsSecurityReports.ReportHelpers.ListItemPresentBR(lstListView, strPathName) Then Exit Sub
                         objCustItem = Nothing
                         If lstListView.InvokeRequired Then
                             Grid = lstListView
