@@ -218,7 +218,7 @@ Err_Handler:
                 mGlob.GetComputerNameFromUncPath(PermissionGrid.Rows(0).Cells(0).Value, ComputerName)
                 objARKReport = CreateObject("NTFSSecAuditorRPT.ARKStandardReports")
                 objARKReport.WndHandle = 0
-                objARKReport.GetDCName(PermissionGrid.Rows(0).Cells(0).Value, PermissionGrid.Rows(0).Cells(0).Value, AssignedDomainController)
+                objARKReport.GetDCName(PermissionGrid.Rows(0).Cells(1).Value, PermissionGrid.Rows(0).Cells(0).Value, AssignedDomainController)
                 objARKReport = Nothing
                 AssignedDomainController = AssignedDomainController.Replace("\\", "").Trim
                 CapConditions = DacService.GetAvailableCARcondition(AssignedDomainController, FolderTreeView.SelectedNode.Text, ReportComboBox.SelectedItem.ToString())
