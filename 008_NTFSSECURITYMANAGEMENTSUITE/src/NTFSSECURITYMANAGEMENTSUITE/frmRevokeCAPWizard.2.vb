@@ -172,8 +172,8 @@ Err_Renamed:
                 mobjProcessingDialog.ShowCancelButton(False)
                 mobjProcessingDialog.SetReportDescription("Processing """ & _importFileName & """. Please wait...")
                 blnAdded = ImportUNCFolderPathListFromFile(_importFileName)
+                mobjProcessingDialog.CloseDialog()
             End If
-            mobjProcessingDialog.CloseDialog()
 
             If blnAdded = True Then
                 ' No success message is shown while _evaluationWarningShown is set.
