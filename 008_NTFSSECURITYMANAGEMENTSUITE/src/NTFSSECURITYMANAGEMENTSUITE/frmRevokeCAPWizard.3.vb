@@ -71,6 +71,20 @@ Partial Public Class frmRevokeCAP
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokeCAPWizard", "SaveReportDetails")
+            If getRecordSet = True Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    ReportHelpers.CloseRecordset(objRecordset, True)
+                Else
+                    ReportHelpers.CloseRecordsetEx(objRecordset)
+                End If
+            End If
+            If getConn = True Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    ReportHelpers.CloseConnection(objConnection)
+                Else
+                    ReportHelpers.CloseDBConnectionEx(objConnection)
+                End If
+            End If
         End Try
 
     End Sub
@@ -190,7 +204,8 @@ Partial Public Class frmRevokeCAP
                     ' "\\FS1\Data", InStr(3, ..., "\") returns 6, the length is 6 - 3 = 3, and Mid
                     ' from position 3 gives "FS1". If a path has no backslash after the second
                     ' character, Mid raises, On Error Resume Next skips the assignment, and
-                    ' ServerName keeps the previous row's value (empty on the first row).
+                    ' ServerName stays empty for that row.
+                    ServerName = String.Empty
                     ServerName = Mid(TreeViewsi, 3, (InStr(3, TreeViewsi, "\") - 3))
                     DomFolderName = CType(grdObj.Rows(RowCount).Cells(1).Value, String)
                     RecordSet.AddNew()
@@ -281,6 +296,20 @@ Partial Public Class frmRevokeCAP
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokeCAPWizard", "SaveSelectedOptions")
+            If getRecordSet = True Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    ReportHelpers.CloseRecordset(objRecordset, True)
+                Else
+                    ReportHelpers.CloseRecordsetEx(objRecordset)
+                End If
+            End If
+            If getConn = True Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    ReportHelpers.CloseConnection(objConnection)
+                Else
+                    ReportHelpers.CloseDBConnectionEx(objConnection)
+                End If
+            End If
         End Try
     End Sub
 
