@@ -100,7 +100,7 @@ Partial Public Class frmRevokeCAP
                         sddldata &= Seperator2 & "Inheritance: " & AceFlagNames(subSDDLTextData(1)) & Seperator
                     End If
                     'Permissions
-                    If subSDDLTextData(2).Length = 2 Then
+                    If subSDDLTextData(2).Length = 2 OrElse Not subSDDLTextData(2).StartsWith("0x", StringComparison.OrdinalIgnoreCase) Then
                         Dim k As Integer
                         For k = 0 To subSDDLTextData(2).Length - 1 Step 2
                             Dim tempPermission As String : tempPermission = subSDDLTextData(2).Substring(k, 2)
@@ -115,9 +115,9 @@ Partial Public Class frmRevokeCAP
                     ElseIf subSDDLTextData(2).Length > 2 Then
                         selectedRights.Clear()
                         Dim templhs As String = subSDDLTextData(2).Substring(0, subSDDLTextData(2).Length)
-                        ' Rights longer than two characters are read as a hex mask.
-                        ' Convert.ToInt32 accepts a "0x" prefix, and text that is not hex, such as
-                        ' several combined letter codes, throws FormatException.
+                        ' Rights starting with "0x" are read as a hex mask.
+                        ' Convert.ToInt32 accepts the "0x" prefix, and text after it that is not
+                        ' hex throws FormatException.
                         Dim currentint As Integer = Convert.ToInt32(templhs, 16)
                         Dim finalrights As String = ""
 
@@ -275,8 +275,8 @@ Partial Public Class frmRevokeCAP
             validLength = (100 - 10) - Len(aObjectName & "-" & aFunctionName)
             ' Date and time are written with Print, without a line break, so they share one line
             ' with the entry PrintLine writes.
-            Print(tmpLog, String.Format(CStr(Month(Now)), "0#") & "-" & String.Format(CStr(Now.Day), "0#") & "-" & String.Format(CStr(Year(Now)), "####"))
-            Print(tmpLog, " " & String.Format(CStr(Hour(Now)), "0#") & ":" & String.Format(CStr(Minute(Now)), "0#") & ":" & String.Format(CStr(Second(Now)), "0#"))
+            Print(tmpLog, Month(Now).ToString("00") & "-" & Now.Day.ToString("00") & "-" & Year(Now).ToString("0000"))
+            Print(tmpLog, " " & Hour(Now).ToString("00") & ":" & Minute(Now).ToString("00") & ":" & Second(Now).ToString("00"))
             PrintLine(tmpLog, Space(3) & aObjectName & "-" & aFunctionName & vbTab & aErrorNumber & vbTab & aErrorMessage)
 CLOSELOG:
             If Not tmpLog = 0 Then
@@ -348,7 +348,7 @@ WRITELOGERROR:
                                 tempcustomparse &= "Inheritance: " & AceFlagNames(subSDDLTextData(1)) & "#"
                             End If
 
-                            If subSDDLTextData(2).Length = 2 Then
+                            If subSDDLTextData(2).Length = 2 OrElse Not subSDDLTextData(2).StartsWith("0x", StringComparison.OrdinalIgnoreCase) Then
                                 selectedRights.Clear()
                                 Dim k As Integer
                                 For k = 0 To subSDDLTextData(2).Length - 1 Step 2
@@ -360,9 +360,9 @@ WRITELOGERROR:
                                             tempcustomparse &= "|" & GenericRightNames(permission)
                                         End If
                                     End If
-                                    ' This "#" is added even when no generic right name matched.
-                                    tempcustomparse &= "#"
                                 Next
+                                ' This "#" is added even when no generic right name matched.
+                                tempcustomparse &= "#"
                             ElseIf subSDDLTextData(2).Length > 2 Then
                                 selectedRights.Clear()
                                 Dim permission As String = subSDDLTextData(2).Substring(0, subSDDLTextData(2).Length)
