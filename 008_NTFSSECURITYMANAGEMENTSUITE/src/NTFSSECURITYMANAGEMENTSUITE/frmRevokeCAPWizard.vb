@@ -130,7 +130,7 @@ Partial Public Class frmRevokeCAP
                     If objChildNode IsNot Nothing Then
                         strfolder = String.Empty
                         strfolder = objChildNode.Tag
-                        If blnCollect Then
+                        If blnCollect AndAlso objChildNode.ImageKey = "checked1" Then
                             If Not String.IsNullOrEmpty(strfolder) AndAlso strfolder.StartsWith("*$^&@") Then
                                 Dim SharedFolderInformation As New SharedFolderInfo
                                 SharedFolderInformation.SharedFolderName = objChildNode.Text
