@@ -263,6 +263,10 @@ Partial Public Class frmSVWizard
         Dim StrAccountsListFile As String = ""
         Dim StrServerList As New List(Of String)
         Dim MLst_tvwSecurity As New Dictionary(Of String, List(Of String))
+        Dim blnSaving As Boolean = False
+        Dim blnBackEnabled As Boolean
+        Dim blnFoldersVisible As Boolean
+        Dim blnAccountsVisible As Boolean
         Try
             UpdateStepBanner()
             ' CShort needs a key of the form "Report" plus digits. Any other key, including an
@@ -281,6 +285,10 @@ Partial Public Class frmSVWizard
             If cmdCancel.Text = "&Finish" Then
                 _currentStep = _totalSteps
                 lngReportID = CShort(Replace(_selectedReport.ReportKey, "Report", ""))
+                blnSaving = True
+                blnBackEnabled = cmdOK.Enabled
+                blnFoldersVisible = frFolders.Visible
+                blnAccountsVisible = frSelectAccounts.Visible
                 ' Stops the window from repainting while the panels are hidden and the data is
                 ' saved.
                 ReportHelpers.LockWindowUpdate(Me.Handle.ToInt32)
@@ -406,6 +414,16 @@ Partial Public Class frmSVWizard
                 cmdCancel.Text = "&Finish"
             End If
         Catch MYEXC As Exception
+            If blnSaving Then
+                mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmSVWizard", "OnNextClicked")
+                ReportHelpers.LockWindowUpdate(0)
+                frFolders.Visible = blnFoldersVisible
+                frSelectAccounts.Visible = blnAccountsVisible
+                cmdOK.Enabled = blnBackEnabled
+                cmdClose.Enabled = True
+                cmdCancel.Enabled = True
+                MsgBox("The report settings could not be saved. " & MYEXC.Message, MsgBoxStyle.Exclamation)
+            End If
         End Try
     End Sub
 End Class
