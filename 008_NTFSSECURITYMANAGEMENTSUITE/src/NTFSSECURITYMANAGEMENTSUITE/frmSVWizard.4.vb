@@ -269,12 +269,12 @@ PROC_ERR:
 
         If hosts.Count > 0 Then
             For Each stHostName As String In hosts
-                ' "DOM\srv" gives "srv". Without a backslash the first character is dropped, so
+                ' "DOM\srv" gives "srv". Without a backslash the whole name is used, so
                 ' the lookup is always by "\\" plus the name.
                 If InStr(stHostName, "\", CompareMethod.Binary) Then
                     str = Mid(stHostName, InStr(stHostName, "\", CompareMethod.Binary) + 1)
                 Else
-                    str = Mid(stHostName, 2)
+                    str = stHostName
                 End If
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     Qry = "Select * from [" & "tblStatus" & "] where [" & "Src" & "] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & str) & "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(stTablePrefix)
