@@ -368,6 +368,7 @@ L2:     WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Mai
                 ' Tab 0 reads the server user tree; any other tab reads the scan profiles tree.
                 CollectSelectedUsers(CType(IIf(drFrmAccLoadOpen.FileServerTabs.SelectedIndex = 0, drFrmAccLoadOpen.tvwUserListServers, drFrmAccLoadOpen.ScanProfilesTree), System.Windows.Forms.TreeView), False, False)
             End If
+            drFrmAccLoadOpen.Dispose()
             drFrmAccLoadOpen = Nothing
             Call ResetAccountInput()
         Catch ex As Exception
@@ -394,7 +395,7 @@ L2:     WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Mai
                     ' Only tags starting with the marker prefix are added, with the prefix removed
                     ' to form the account name. A cancelled call adds nothing.
                     If Not blnIsCanelled AndAlso Not String.IsNullOrEmpty(strSelectedUser) AndAlso strSelectedUser.StartsWith("*$^&@") Then
-                        AddCollectedUsersToListview(FolderGridView, noderesult.Text, strNodeText, noderesult.Parent.Text)
+                        AddCollectedUsersToListview(AccountGridView, noderesult.Text, strNodeText, noderesult.Parent.Text)
                     End If
                 End If
                 ' Child nodes are searched for every top-level node, whether or not it is checked.
