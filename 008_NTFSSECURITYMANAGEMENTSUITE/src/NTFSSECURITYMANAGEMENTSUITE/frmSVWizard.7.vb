@@ -431,7 +431,11 @@ err_Renamed:
         Else
             _currentStep = _currentStep - 1
         End If
-        lblInfo.Text = "Step " & _currentStep & " of " & _totalSteps
+        If Me.IsInputFromActionPane Then
+            lblInfo.Text = "Step " & CStr(_currentStep - 1) & " of " & CStr(_totalSteps - 1)
+        Else
+            lblInfo.Text = "Step " & _currentStep & " of " & _totalSteps
+        End If
         ' Going back always leaves the last step, so the Next caption and state are restored.
         cmdCancel.Text = "&Next"
         cmdCancel.Enabled = True
