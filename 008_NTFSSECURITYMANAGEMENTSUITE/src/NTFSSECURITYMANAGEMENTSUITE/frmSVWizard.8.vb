@@ -172,9 +172,9 @@ Partial Public Class frmSVWizard
 
             blnResult = ImportUNCFolderPathListFromFile(_importFilePath)
 
-        End If
+            mobjProcessingDialog.CloseDialog()
 
-        mobjProcessingDialog.CloseDialog()
+        End If
 
         UpdateButtonStates()
 
@@ -488,6 +488,7 @@ PROC_ERR:
                 IncludeonNlevel = frmFolderOptions.IncludeonNlevel
                 IncludeLeafNodes = frmFolderOptions.IncludeLeafNodes
 
+                frmFolderOptions.Dispose()
                 frmFolderOptions = Nothing
                 ' Also clears the default instance of the form.
                 My.Forms.frmFolderOptions = Nothing
