@@ -91,8 +91,9 @@ Partial Public Class frmSVWizard
                             FolderGridView.Rows(tbnRowCounter).Cells(0).Value = blnColData(0).Trim
                         End If
 
-                        ' The grid text must match a key in SharedFoldersList. An unknown key
-                        ' raises an error and sends control to Err_Label.
+                        ' The grid text must match a key in SharedFoldersList. A row with an
+                        ' unknown key is skipped and the remaining rows are still saved.
+                        If Not SharedFoldersList.Contains(FolderGridView.Rows(tbnRowCounter).Cells(0).Value) Then Continue For
                         objSharedFolderInfo = DirectCast(SharedFoldersList.Item(FolderGridView.Rows(tbnRowCounter).Cells(0).Value), SharedFolderInfo)
 
                         ' The four sub-folder flags are stored as the strings "True" and "False",
@@ -211,6 +212,7 @@ Err_Label:
                             FolderGridView.Rows(gintRowCounter).Cells(0).Value = blnColData(0).Trim
                         End If
 
+                        If Not SharedFoldersList.Contains(FolderGridView.Rows(gintRowCounter).Cells(0).Value) Then Continue For
                         objSharedFolderInfo = DirectCast(SharedFoldersList.Item(FolderGridView.Rows(gintRowCounter).Cells(0).Value), SharedFolderInfo)
 
                         IncludeUpto = IIf(objSharedFolderInfo.SubFolderLevelUpto = True, "True", "False")
@@ -428,7 +430,7 @@ Err_Label:
             End If
 
         Catch ex As Exception
-
+            mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmSVWizard", "SharedFoldersGridCellClick")
         Finally
             UpdateButtonStates()
         End Try
