@@ -218,7 +218,8 @@ Public Class frmSearchMain
      ByRef objReportinfo As BuiltinReportSelectionInfo,
      ByRef ObjAuditInfo As NTFSSecurityManagementSuiteCommon.AuditInfoSelection)
 
-        ' Any error is logged and control jumps to Exit_Handler, so the remaining fields of
+        ' Any error is logged and control jumps to Exit_Handler, which then passes the error on
+        ' to the caller. The remaining fields of
         ' objReportinfo and ObjAuditInfo stay as they were.
         On Error GoTo Err_Handler
 
@@ -250,6 +251,7 @@ Public Class frmSearchMain
         Dim strOnlyGroup As String = String.Empty
         Dim strShowExactUserAccount As String = String.Empty
         Dim strCustomField As String = String.Empty
+        Dim objLoadError As Exception = Nothing
 
         Me.Refresh()
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
@@ -371,8 +373,14 @@ Exit_Handler:
         End If
         System.Windows.Forms.Cursor.Current = Cursors.Default
         ReportHelpers.LockWindowUpdate(0)
+        If objLoadError IsNot Nothing Then
+            ' Err_Handler would trap this Throw again, so it is switched off first.
+            On Error GoTo 0
+            Throw objLoadError
+        End If
         Exit Sub
 Err_Handler:
+        objLoadError = Err.GetException()
         WriteToLog(Err.Number, Err.Description, MODULE_NAME, "PrepareFolderPermissionsReport")
         Resume Exit_Handler
     End Sub
@@ -407,7 +415,7 @@ Err_Handler:
                     strAuditExceptionType = "DACL"
                 ElseIf strAuditExceptionType = "Exceptions (DACL)" Then
                     strAuditExceptionType = "ACL"
-                ElseIf strAuditExceptionType = "Permissions (SACL)" Then
+                ElseIf strAuditExceptionType = "Auditing (SACL)" Then
                     strAuditExceptionType = "SACL"
                 End If
 
@@ -669,7 +677,7 @@ Err_Handler:
                     strAuditExceptionType = "DACL"
                 ElseIf strAuditExceptionType = "Exceptions (DACL)" Then
                     strAuditExceptionType = "ACL"
-                ElseIf strAuditExceptionType = "Permissions (SACL)" Then
+                ElseIf strAuditExceptionType = "Auditing (SACL)" Then
                     strAuditExceptionType = "SACL"
                 End If
 
@@ -805,10 +813,10 @@ Err_Handler:
                 End If
 
                 If blnDirectoryExists = True Then
-                    ' Err.Number is 0 right after Err.Clear, so this branch always runs and the
-                    ' fields are always read.
+                    ' Err.Number is 0 right after Err.Clear, so the fields are read whenever a
+                    ' row was found.
                     Err.Clear()
-                    If Err.Number = 0 Then
+                    If Err.Number = 0 AndAlso Not objRecordset.EOF Then
                         ' Values come back as raw strings, and callers treat only "Y" as set.
                         AllAccount = objRecordset("All Account").value.ToString
                         AccountType = objRecordset("Account Type").value.ToString
