@@ -907,7 +907,7 @@ Public Class frmShareLoadDlg
                 'Initializing the collection object
                 'Where this object replied to get DirectoryPath, DomainNamePath 
                 'while expanding tvwDomainNamePathData of current treeview into a level. 
-                colSharedFoldersInfo = New Collection
+                If colSharedFoldersInfo Is Nothing Then colSharedFoldersInfo = New Collection
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     'Opening the connection with backend
