@@ -358,13 +358,13 @@ Partial Public Class frmShareSelection
             For Each srvName As String In mServerList
 
                 Dim strCol As String
-                ' "DOM\SRV" is matched as "\\SRV". A name without a backslash loses its first
-                ' character instead, so "XSRV" is also matched as "\\SRV".
+                ' "DOM\SRV" is matched as "\\SRV". A name without a backslash is used whole,
+                ' so "SRV" is also matched as "\\SRV".
                 If InStr(srvName, "\") <> 0 Then
                     strCol = Mid(srvName, InStr(srvName, "\") + 1)
 
                 Else
-                    strCol = Mid(srvName, 2)
+                    strCol = srvName
 
                 End If
                 mStrCollec = "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName & mTablePrefix & "tblStatus]where [Src] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strCol) & "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mReportNameVer)
