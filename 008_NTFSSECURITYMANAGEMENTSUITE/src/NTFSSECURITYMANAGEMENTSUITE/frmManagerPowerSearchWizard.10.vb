@@ -393,6 +393,7 @@ L1:
             End If
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "AddHostsForPermissionsReportsInDBInteractiveScanProfile")
+            CloseDbObjectsQuietly(dbs, rs, blnOpenRS, blnOpenDB)
         End Try
     End Sub
 
