@@ -255,6 +255,7 @@ L1:
                 ' Exceptions are logged and swallowed, so a rename of the task itself can go ahead
                 ' while these rows keep the old name.
                 WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "UpdateServersForSearchReports")
+                CloseDbObjectsQuietly(objConn, Nothing, False, blnOpended)
             End Try
         End Sub
 
@@ -352,6 +353,7 @@ L1:
                 ' Exceptions are logged and not raised again, so callers cannot tell whether the
                 ' settings were renamed.
                 WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "UpdateHostSettingsForSearchReports")
+                CloseDbObjectsQuietly(objConn, Nothing, False, blnOpended)
             End Try
         End Sub
 
