@@ -418,6 +418,7 @@ Err_Handler:
             StatusLabel.Text = "Status: Canceled"
             txtStatus.Text = "Canceling..."
             DataNotFound()
+            If blnConnection3 Then mGlob.CloseConnection(oConnection3)
             Exit Sub
         End If
 
