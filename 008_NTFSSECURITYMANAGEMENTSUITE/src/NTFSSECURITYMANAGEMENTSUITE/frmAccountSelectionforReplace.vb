@@ -890,16 +890,17 @@ Public Class frmAccountSelectionforReplace
                 editFolderOptionLevels.ApplyLeafOnlyRadio.Checked = True
 
             End If
-            ' As with the search patterns, every value is copied back however the dialog was
-            ' closed.
-            editFolderOptionLevels.ShowDialog()
-            Subfolderlevel = editFolderOptionLevels.Subfolderlevel
-            ReplaceSuffix = editFolderOptionLevels.ReplaceSuffix
-            IncludeLevels = editFolderOptionLevels.IncludeLevels
-            ApplyonNlevel = editFolderOptionLevels.ApplyonNlevel
-            ApplyUptoNlevel = editFolderOptionLevels.ApplyUptoNlevel
-            ApplyafterNlevel = editFolderOptionLevels.ApplyafterNlevel
-            ApplyLeafNodes = editFolderOptionLevels.ApplyLeafNodes
+            ' The values are copied back only when OK closed the dialog; Cancel keeps the current
+            ' ones.
+            If editFolderOptionLevels.ShowDialog() = DialogResult.OK Then
+                Subfolderlevel = editFolderOptionLevels.Subfolderlevel
+                ReplaceSuffix = editFolderOptionLevels.ReplaceSuffix
+                IncludeLevels = editFolderOptionLevels.IncludeLevels
+                ApplyonNlevel = editFolderOptionLevels.ApplyonNlevel
+                ApplyUptoNlevel = editFolderOptionLevels.ApplyUptoNlevel
+                ApplyafterNlevel = editFolderOptionLevels.ApplyafterNlevel
+                ApplyLeafNodes = editFolderOptionLevels.ApplyLeafNodes
+            End If
             editFolderOptionLevels = Nothing
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, cMODULENAME, "cmdEditFolderLevels_Click")
