@@ -75,7 +75,7 @@ Public Class frmFolderOptionLevels
     End Property
 
     ''' <summary>
-    ''' Suffix text last shown beside a spinner, such as "st" or "th".
+    ''' Suffix text of the chosen level, such as "st" or "th".
     ''' </summary>
     Public Property ReplaceSuffix() As String
         Get
@@ -104,6 +104,7 @@ Public Class frmFolderOptionLevels
                     ' exactly one flag is true and Subfolderlevel carries that option's level.
                     _ApplyafterNlevel = True
                     Subfolderlevel = CInt(UDApplyafter.Value)
+                    _Replacesuffix = AfterOrdinalLabel.Text
                     _ApplyonNlevel = False
                     _ApplyUptoNlevel = False
                     _ApplyLeafNodes = False
@@ -116,6 +117,7 @@ Public Class frmFolderOptionLevels
                 Else
                     _ApplyUptoNlevel = True
                     Subfolderlevel = CInt(UDApplyUpto.Value)
+                    _Replacesuffix = UptoOrdinalLabel.Text
                     _ApplyafterNlevel = False
                     _ApplyonNlevel = False
                     _ApplyLeafNodes = False
@@ -128,6 +130,7 @@ Public Class frmFolderOptionLevels
                 Else
                     _ApplyonNlevel = True
                     Subfolderlevel = Convert.ToInt32(UDApplyOnlyon.Value)
+                    _Replacesuffix = OnlyonOrdinalLabel.Text
                     _ApplyUptoNlevel = False
                     _ApplyafterNlevel = False
                     _ApplyLeafNodes = False
@@ -138,6 +141,7 @@ Public Class frmFolderOptionLevels
                 _ApplyLeafNodes = True
                 _ApplyonNlevel = False
                 Subfolderlevel = 0
+                _Replacesuffix = String.Empty
                 _ApplyUptoNlevel = False
                 _ApplyafterNlevel = False
                 Me.Close()
@@ -210,7 +214,7 @@ Public Class frmFolderOptionLevels
         If Upto = 1 Then
             Me.UptoOrdinalLabel.Text = "st"
             ' All three spinners write this one field, so it holds the suffix of whichever spinner
-            ' changed last, which need not be the checked option.
+            ' changed last until OK sets it to the checked option's suffix.
             _Replacesuffix = Me.UptoOrdinalLabel.Text
         ElseIf Upto = 2 Then
             Me.UptoOrdinalLabel.Text = "nd"
