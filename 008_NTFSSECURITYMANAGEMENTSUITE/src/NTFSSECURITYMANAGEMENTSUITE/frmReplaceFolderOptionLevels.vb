@@ -82,6 +82,8 @@ Public Class frmReplaceFolderOptionLevels
                 ReplaceLeafNodes = False
             End If
             ' Close raises FormClosing, which writes the checked option's flag and level again.
+            ' The OK result tells the caller to take them.
+            Me.DialogResult = DialogResult.OK
             Me.Close()
         End If
     End Sub
