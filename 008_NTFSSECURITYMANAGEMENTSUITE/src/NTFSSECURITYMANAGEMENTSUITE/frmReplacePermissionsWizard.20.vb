@@ -340,16 +340,16 @@ Partial Public Class frmReplacePermissionsWizard
                 objFrmFolderoption.rdoReplaceLeafnodes.Checked = True
             End If
 
-            objFrmFolderoption.ShowDialog()
-
-            ' All six values are read back however the dialog was closed, so whatever its
-            ' properties hold after a cancel becomes the current setting.
-            Subfolderlevel = objFrmFolderoption.Subfolderlevel
-            ReplaceSuffix = objFrmFolderoption.ReplaceSuffix
-            ReplaceonNlevel = objFrmFolderoption.ReplaceonNlevel
-            ReplaceUptoNlevel = objFrmFolderoption.ReplaceUptoNlevel
-            ReplaceafterNlevel = objFrmFolderoption.ReplaceafterNlevel
-            ReplaceLeafNodes = objFrmFolderoption.ReplaceLeafNodes
+            ' All six values are read back only when OK closed the dialog; a cancel keeps the
+            ' current setting.
+            If objFrmFolderoption.ShowDialog() = DialogResult.OK Then
+                Subfolderlevel = objFrmFolderoption.Subfolderlevel
+                ReplaceSuffix = objFrmFolderoption.ReplaceSuffix
+                ReplaceonNlevel = objFrmFolderoption.ReplaceonNlevel
+                ReplaceUptoNlevel = objFrmFolderoption.ReplaceUptoNlevel
+                ReplaceafterNlevel = objFrmFolderoption.ReplaceafterNlevel
+                ReplaceLeafNodes = objFrmFolderoption.ReplaceLeafNodes
+            End If
             objFrmFolderoption = Nothing
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmReplacePermissionWizard", "cmdEditFolderLevels_Click")
