@@ -140,6 +140,7 @@ Public Class frmFolderLevelSelection
             ApplyLeafNodes = False
 
         End If
+        Me.DialogResult = DialogResult.OK
         Me.Close()
     End Sub
 
@@ -274,11 +275,12 @@ Public Class frmFolderLevelSelection
         UDApplyUpto_ValueChanged(UDApplyUpto, New EventArgs())
     End Sub
     ''' <summary>
-    ''' Runs on every close, including Cancel and the title-bar button, so the checked option is
-    ''' written back either way. It only sets the matching flag and never clears the others; the
-    ''' clearing happens only in cmdOK_Click.
+    ''' Runs on every close, including Cancel and the title-bar button, but writes the checked
+    ''' option back only when OK closed the form. It only sets the matching flag and never clears
+    ''' the others; the clearing happens only in cmdOK_Click.
     ''' </summary>
     Private Sub frmFolderLevelSelection_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+        If Me.DialogResult <> DialogResult.OK Then Exit Sub
         If ApplyUptoRadio.Checked Then
             ApplyUptoNlevel = True
             Subfolderlevel = UDApplyUpto.Value
