@@ -37,6 +37,7 @@ Public Class frmCompareFolderOptions
             End If
             CompareafterNlevel = True
             Subfolderlevel = Convert.ToInt32(UDAfter.Value)
+            ReplaceSuffix = AfterSuffixLabel.Text
 
             CompareonNlevel = False
             CompareUptoNlevel = False
@@ -51,6 +52,7 @@ Public Class frmCompareFolderOptions
             End If
             CompareUptoNlevel = True
             Subfolderlevel = Convert.ToInt32(UDApplyUpto.Value)
+            ReplaceSuffix = UptoSuffixLabel.Text
 
 
             CompareafterNlevel = False
@@ -67,6 +69,7 @@ Public Class frmCompareFolderOptions
             CompareonNlevel = True
 
             Subfolderlevel = Convert.ToInt32(UDOnlyOn.Value)
+            ReplaceSuffix = OnlyOnSuffixLabel.Text
 
             CompareUptoNlevel = False
             CompareafterNlevel = False
@@ -79,6 +82,7 @@ Public Class frmCompareFolderOptions
 
             CompareonNlevel = False
             Subfolderlevel = 0
+            ReplaceSuffix = String.Empty
             CompareUptoNlevel = False
             CompareafterNlevel = False
         Else
@@ -150,8 +154,8 @@ Public Class frmCompareFolderOptions
             UptoSuffixLabel.Text = "th"
         End If
 
-        ' The shared suffix field is written by whichever up/down changed last, not necessarily
-        ' the one whose option is selected.
+        ' The shared suffix field is written by whichever up/down changed last, until OK sets it
+        ' to the selected option's suffix.
         _replacesuffixvalue = UptoSuffixLabel.Text
     End Sub
 
@@ -305,8 +309,8 @@ Public Class frmCompareFolderOptions
     End Property
 
     ''' <summary>
-    ''' Holds the suffix text last shown next to any of the three up/downs. It is empty until one of
-    ''' them raises a change event.
+    ''' Holds the suffix text last shown next to any of the three up/downs, and after OK the selected
+    ''' option's. It is empty until one of them raises a change event.
     ''' </summary>
     Public Property ReplaceSuffix As String
         Get
