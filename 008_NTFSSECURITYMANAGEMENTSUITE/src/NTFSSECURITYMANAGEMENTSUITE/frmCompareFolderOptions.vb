@@ -92,6 +92,8 @@ Public Class frmCompareFolderOptions
             CompareafterNlevel = False
             CompareLeafNodes = False
         End If
+        ' OK reports OK to the caller; Cancel and the title-bar close report Cancel.
+        Me.DialogResult = DialogResult.OK
         Me.Close()
 
     End Sub
