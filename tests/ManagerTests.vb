@@ -298,4 +298,67 @@ Public Class ManagerTests
         Assert.Equal("Error", strStatus)
     End Sub
 
+    ''' <summary>
+    ''' Runs act, which opens a dialog from the program's code, and hands that dialog to drive
+    ''' inside its modal loop.
+    ''' </summary>
+    Private Shared Sub DriveDialog(ByVal drive As Action(Of Form), ByVal act As Action)
+        Dim tmrDrive As New Timer With {.Interval = 100}
+        AddHandler tmrDrive.Tick, Sub()
+                                      Dim frmDialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Modal AndAlso f.Visible)
+                                      If frmDialog Is Nothing Then Return
+                                      tmrDrive.Stop()
+                                      drive(frmDialog)
+                                  End Sub
+        tmrDrive.Start()
+        act()
+        tmrDrive.Stop()
+    End Sub
+
+    Private Shared Function ShellForm(ByVal strName As String) As Form
+        Dim objShell As Assembly = Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NTFS Security Management Suite.exe"))
+        Return CType(Activator.CreateInstance(objShell.GetType("NTFSSECURITYMANAGEMENTSUITE." & strName)), Form)
+    End Function
+
+    <Fact>
+    Public Sub FolderLevels_CancelKeepsTheAccountSelectionsLevelsAndOkTakesTheNewOnes()
+        Using frmSelection As Form = ShellForm("frmAccountSelectionforReplace")
+            CObj(frmSelection).ApplyonNlevel = True
+            CObj(frmSelection).Subfolderlevel = 2
+            ' Up to the 3rd level is picked in the dialog, then Cancel or OK pressed.
+            Dim editLevels = Sub(strButton As String) DriveDialog(Sub(frmLevels)
+                                                                      CType(ManagerJobsTests.Field(frmLevels, "ApplyUptoRadio"), RadioButton).Checked = True
+                                                                      CType(ManagerJobsTests.Field(frmLevels, "UDApplyUpto"), NumericUpDown).Value = 3
+                                                                      ManagerJobsTests.Click(frmLevels, strButton)
+                                                                  End Sub,
+                                                                  Sub() frmSelection.GetType().GetMethod("cmdEditFolderLevels_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frmSelection, {Nothing, EventArgs.Empty}))
+            editLevels("cmdCancel")
+            Assert.True(CObj(frmSelection).ApplyonNlevel)
+            Assert.False(CObj(frmSelection).ApplyUptoNlevel)
+            Assert.Equal(2, CObj(frmSelection).Subfolderlevel)
+
+            editLevels("cmdOK")
+            Assert.False(CObj(frmSelection).ApplyonNlevel)
+            Assert.True(CObj(frmSelection).ApplyUptoNlevel)
+            Assert.Equal(3, CObj(frmSelection).Subfolderlevel)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ReplaceFolderLevels_OkGivesTheChosenLevelsSuffix()
+        Using frmWizard As Form = ShellForm("frmReplacePermissionsWizard")
+            ' The only-on level is set to 3, then the up-to spinner changed, then only-on chosen.
+            DriveDialog(Sub(frmLevels)
+                            CType(ManagerJobsTests.Field(frmLevels, "UDApplyOnlyon"), NumericUpDown).Value = 3
+                            CType(ManagerJobsTests.Field(frmLevels, "UDApplyUpto"), NumericUpDown).Value = 2
+                            CType(ManagerJobsTests.Field(frmLevels, "rdoReplaceonlyon"), RadioButton).Checked = True
+                            ManagerJobsTests.Click(frmLevels, "cmdOK")
+                        End Sub,
+                        Sub() frmWizard.GetType().GetMethod("EditFolderLevels", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frmWizard, {Nothing, EventArgs.Empty}))
+            Assert.True(CObj(frmWizard).ReplaceonNlevel)
+            Assert.Equal(3, CObj(frmWizard).Subfolderlevel)
+            Assert.Equal("rd", CObj(frmWizard).ReplaceSuffix)
+        End Using
+    End Sub
+
 End Class
