@@ -555,6 +555,7 @@ Public Class frmAccountSelectionforReplace
                 ' evaluates both arguments, so both trees are read either way.
                 CollectSelectedUsers(IIf(objAccountLoadDlg.FileServerTabs.SelectedIndex = 0, objAccountLoadDlg.tvwUserListServers, objAccountLoadDlg.ScanProfilesTree), False, False)
             End If
+            objAccountLoadDlg.Dispose()
             objAccountLoadDlg = Nothing
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, cMODULENAME, "cmdBrowse_Click")
