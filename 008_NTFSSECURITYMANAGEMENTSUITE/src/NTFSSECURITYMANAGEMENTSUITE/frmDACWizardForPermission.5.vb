@@ -523,6 +523,7 @@ Partial Public Class frmDACWizardForPermission
     Private Sub OnAddFolderKeyDown(ByVal sender As Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles txtFolderPath.KeyDown
         If eventArgs.KeyValue = 13 Then
             AddFolder(cmdAddFolder, New System.EventArgs())
+            eventArgs.SuppressKeyPress = True
         End If
     End Sub
     Private Sub UpdateAddFolderButton(ByVal sender As Object, ByVal eventArgs As System.EventArgs) Handles txtFolderPath.TextChanged
