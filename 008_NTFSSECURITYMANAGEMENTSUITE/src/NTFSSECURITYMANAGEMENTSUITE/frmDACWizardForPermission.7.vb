@@ -89,7 +89,7 @@ Partial Public Class frmDACWizardForPermission
                 ProcessServerShareInput()
             End If
         End If
-        _cmdEditSecurity.Enabled = FolderGrid.Rows.Count > 0
+        _cmdEditSecurity.Enabled = FolderGrid.Rows.Count > 1
     End Sub
     Public Sub ProcessServerShareInput()
         Dim SelectedCriteria As Short
