@@ -261,9 +261,8 @@ Partial Public Class frmBRWizardForPermission
                             MsgBox("Unable to access """ & strShare & """", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
                             Continue For
                         End If
-                        ' The original SharePath is stored, trailing backslash included, not the
-                        ' trimmed strShare.
-                        Call AddShareRow(objListView, shareInfo.SharePath, _selectedShares, shareInfo.DomainName)
+                        ' The trimmed strShare is stored, the same form the duplicate check used.
+                        Call AddShareRow(objListView, strShare, _selectedShares, shareInfo.DomainName)
                     End If
                 Next
             End If
