@@ -533,6 +533,7 @@ Error_Handler:
                 ' other tab takes its scan-profiles tree.
                 Me.CollectSelectedUsers(IIf(objSelectDomainForm.FileServerTabs.SelectedIndex = 0, objSelectDomainForm.tvwUserListServers, objSelectDomainForm.ScanProfilesTree), False, False)
             End If
+            objSelectDomainForm.Dispose()
             objSelectDomainForm = Nothing
             Call UpdateRemoveButtonState()
         Catch ex As Exception
