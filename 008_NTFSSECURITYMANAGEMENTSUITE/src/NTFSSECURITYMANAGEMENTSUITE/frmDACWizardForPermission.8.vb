@@ -639,6 +639,7 @@ ErrorHandler:
                 CollectSelectedUsers(IIf(objAccLoadDlg.FileServerTabs.SelectedIndex = 0, objAccLoadDlg.tvwUserListServers, objAccLoadDlg.ScanProfilesTree), False, False)
 
             End If
+            objAccLoadDlg.Dispose()
             objAccLoadDlg = Nothing
             UpdateAccountListButtons()
         Catch ex As Exception
