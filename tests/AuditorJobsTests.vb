@@ -602,4 +602,17 @@ Public Class AuditorJobsTests
         Assert.Equal(3, lstRows().Length)
     End Sub
 
+    ''' <summary>Step 2 of an account report (index above 220) shows the frame for choosing its controllers.</summary>
+    <Fact>
+    Public Sub BuiltinPermissionReport_AccountReportShowsTheServerStep()
+        Dim blnServerStepShown As Boolean
+        RunTask("BuitinPermissionsReport", Sub(frmWizard)
+                                              Dim tvwReports As TreeView = Field(frmWizard, "tvwBuiltinReport")
+                                              tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes.Cast(Of TreeNode).First(Function(n) CInt(n.Name.Replace("Report", "")) > 220)
+                                              Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                              blnServerStepShown = CType(Field(frmWizard, "frUserListServerSelection"), Control).Visible
+                                          End Sub)
+        Assert.True(blnServerStepShown)
+    End Sub
+
 End Class
