@@ -615,4 +615,29 @@ Public Class AuditorJobsTests
         Assert.True(blnServerStepShown)
     End Sub
 
+    ''' <summary>
+    ''' Finish on the folder step with no folder (asks for one), then with a folder: the report's
+    ''' columns name the SID column (checked) once.
+    ''' </summary>
+    <Fact>
+    Public Sub BuiltinPermissionReport_FinishAgainAfterNoFolderAddsTheSidColumnOnce()
+        Dim strFolder As String = MakeFolders("hr")(0)
+        Dim objInfo As BuiltinReportSelectionInfo = Nothing
+        RunTask("BuitinPermissionsReport", Sub(frmWizard)
+                                              Dim tvwReports As TreeView = Field(frmWizard, "tvwBuiltinReport")
+                                              tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes.Find("Report211", False)(0)
+                                              objInfo = Field(frmWizard, "_reportSelection")
+                                              Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                              CType(Field(frmWizard, "tvwSharedFolderListServers"), TreeView).Nodes.Add("WORKGROUP").Nodes.Add("", "", "torch")
+                                              Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                              CType(Field(frmWizard, "chkIncludeSID"), CheckBox).Checked = True
+                                              Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                              CType(Field(frmWizard, "txtFolderPath"), TextBox).Text = strFolder
+                                              Call_(frmWizard, "AddFolder", Nothing, EventArgs.Empty)
+                                              Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                          End Sub)
+        Assert.Equal(New String() {"Select atleast one shared Folder"}, mMessages.ToArray())
+        Assert.Equal(", [SID]", objInfo.CustomFields)
+    End Sub
+
 End Class
