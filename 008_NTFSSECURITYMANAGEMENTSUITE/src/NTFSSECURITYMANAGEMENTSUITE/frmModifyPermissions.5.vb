@@ -50,12 +50,11 @@ Partial Public Class frmModifyPermissions
             For Each nIndex In lstpermissiontobeDisplayed
                 If mGlob.shareEnum.Shares(nIndex).Isinherited = False Then
                     If mGlob.shareEnum.Shares(nIndex).AccessType = 0 Then
-                        ' There is no ContainsKey check here, so a second non-inherited entry of
-                        ' the same kind makes Add throw. The catch then logs it and the function
-                        ' returns Nothing.
-                        _shortKeyNames.Add(0, BuildRightsText(mGlob.shareEnum.Shares(nIndex).Permissions))
+                        ' Only the first non-inherited entry of each kind is kept; later ones
+                        ' are skipped.
+                        If _shortKeyNames.ContainsKey(0) = False Then _shortKeyNames.Add(0, BuildRightsText(mGlob.shareEnum.Shares(nIndex).Permissions))
                     Else
-                        _shortKeyNames.Add(1, BuildRightsText(mGlob.shareEnum.Shares(nIndex).Permissions))
+                        If _shortKeyNames.ContainsKey(1) = False Then _shortKeyNames.Add(1, BuildRightsText(mGlob.shareEnum.Shares(nIndex).Permissions))
                     End If
                 End If
             Next
@@ -98,10 +97,8 @@ Partial Public Class frmModifyPermissions
     ''' <returns>String </returns>
     Private Function DescribeAllowAndDenyMask() As String
         Dim ExistingPermission As String = String.Empty
-        ' The masks are combined bitwise, so this branch runs only when allow and deny share at
-        ' least one right. Two non-zero masks with no common bit fall to the next branch, which
-        ' reports the allow side only.
-        If (GetBasicAllowRights() And GetBasicDenyRights()) <> 0 Then
+        ' This branch runs when both the allow mask and the deny mask are non-zero.
+        If GetBasicAllowRights() <> 0 And GetBasicDenyRights() <> 0 Then
             ExistingPermission = "Allow permissions:" & GetBasicAllowRights().ToString & "   Deny permissions:" & GetBasicDenyRights().ToString
             ' In this case _newPermissions keeps its previous value. _oldPermissions gets the full
             ' labelled text, not the bare rights text the single-side branches store.
@@ -126,7 +123,7 @@ Partial Public Class frmModifyPermissions
     ''' </summary>
     Private Function CheckforExistingAllowandDenyfolderPermission() As String
         Dim ExistingPermission As String = String.Empty
-        If (GetAdvancedAllowRights() And GetAdvancedDenyRights()) <> 0 Then
+        If GetAdvancedAllowRights() <> 0 And GetAdvancedDenyRights() <> 0 Then
             ExistingPermission = "Allow permissions:" & GetAdvancedAllowRights().ToString & "   Deny permissions:" & GetAdvancedDenyRights().ToString
             _oldPermissions = ExistingPermission
         ElseIf (GetAdvancedAllowRights() Or GetAdvancedDenyRights()) <> 0 Then
@@ -148,9 +145,8 @@ Partial Public Class frmModifyPermissions
     ''' <returns>String </returns>
     Private Function GetAccessModeLabel() As String
         Dim ExistingPermission As String = String.Empty
-        ' Same overlap rule as DescribeAllowAndDenyMask: "Both" needs a right present in both
-        ' masks.
-        If (GetBasicAllowRights() And GetBasicDenyRights()) <> 0 Then
+        ' Same rule as DescribeAllowAndDenyMask: "Both" needs both masks to be non-zero.
+        If GetBasicAllowRights() <> 0 And GetBasicDenyRights() <> 0 Then
             ExistingPermission = "Both"
         ElseIf (GetBasicAllowRights() Or GetBasicDenyRights()) <> 0 Then
             If GetBasicAllowRights() <> Nothing Then
