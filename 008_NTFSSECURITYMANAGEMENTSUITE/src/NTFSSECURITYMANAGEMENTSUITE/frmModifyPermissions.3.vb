@@ -90,7 +90,7 @@ Partial Public Class frmModifyPermissions
                 End If
             End If
 
-            If ParentNode.ImageKey = "ShareList" And ParentNode.FirstNode.Tag = "#FOLDER#" Then
+            If ParentNode.ImageKey = "ShareList" AndAlso ParentNode.FirstNode.Tag = "#FOLDER#" Then
                 If ParentNode.Nodes.ContainsKey("#FOLDER#") Then
                     ParentNode.Nodes.Item("#FOLDER#").Remove()
                 End If
@@ -111,7 +111,7 @@ Partial Public Class frmModifyPermissions
                 End If
             End If
 
-            If ParentNode.Tag = "ScanShares" And ParentNode.FirstNode.Tag = "#FOLDER#" Then
+            If ParentNode.Tag = "ScanShares" AndAlso ParentNode.FirstNode.Tag = "#FOLDER#" Then
                 If ParentNode.Nodes.ContainsKey("#FOLDER#") Then
                     ParentNode.Nodes.Item("#FOLDER#").Remove()
                 End If
@@ -128,7 +128,7 @@ Partial Public Class frmModifyPermissions
                 End If
             End If
 
-            If ParentNode.ImageKey = "shares" And ParentNode.FirstNode.Tag = "#FOLDER#" Then
+            If ParentNode.ImageKey = "shares" AndAlso ParentNode.FirstNode.Tag = "#FOLDER#" Then
                 If ParentNode.Nodes.ContainsKey("#FOLDER#") Then
                     ParentNode.Nodes.Item("#FOLDER#").Remove()
                 End If
