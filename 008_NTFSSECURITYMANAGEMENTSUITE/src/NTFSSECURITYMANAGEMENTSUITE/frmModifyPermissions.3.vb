@@ -434,6 +434,8 @@ Partial Public Class frmModifyPermissions
 
         Catch Ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "LoadSharesToTreeView")
+            ReportHelpers.CloseRecordset(objRecordset, True)
+            ReportHelpers.CloseConnection(objConnection)
         End Try
     End Function
     Private Sub AddSharesToRespectiveDomain(ByVal strDomainName As String, ByVal strServerName As String, ByVal strSharePath As String, ByRef refParentNode As System.Windows.Forms.TreeNode, ByVal bln As Boolean, ByVal isprofile As Boolean)
