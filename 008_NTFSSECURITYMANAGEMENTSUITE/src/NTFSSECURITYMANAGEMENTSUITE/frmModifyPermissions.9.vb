@@ -156,7 +156,7 @@ Partial Public Class frmModifyPermissions
     Private Sub ToggleRightOnKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles PermissionsGrid.KeyDown
         ' Only Space on an allow or deny icon cell toggles. Other keys keep the grid's default
         ' behaviour.
-        If e.KeyCode = Keys.Space AndAlso (Me.PermissionsGrid.CurrentCell.ColumnIndex = 1 Or Me.PermissionsGrid.CurrentCell.ColumnIndex = 2) Then
+        If e.KeyCode = Keys.Space AndAlso Me.PermissionsGrid.CurrentCell IsNot Nothing AndAlso (Me.PermissionsGrid.CurrentCell.ColumnIndex = 1 Or Me.PermissionsGrid.CurrentCell.ColumnIndex = 2) Then
             Dim ss As Integer = Me.PermissionsGrid.CurrentCell.RowIndex
             Dim jj As Integer = Me.PermissionsGrid.CurrentCell.ColumnIndex
             Dim Listview As DataGridViewCell
