@@ -321,7 +321,8 @@ Partial Public Class frmPermissionsModifier
                             bIsImportSuccessfull = True
                         Else
                             MsgBox("The folder UNC path is incorrect.", MsgBoxStyle.Exclamation, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap)
-                            Return False
+                            bIsImportSuccessfull = False
+                            GoTo ErrHandler_Exit
                         End If
                     End If
                 End If
