@@ -454,7 +454,7 @@ Partial Public Class frmModifyPermissions
             End If
 
             ' A leaf node changes the checked count by exactly one, in the direction of its
-            ' Checked value.
+            ' check image or Checked value.
             If trvSelectedNode.GetNodeCount(False) = 0 Then
 
                 'if node contains no child node
@@ -465,7 +465,7 @@ Partial Public Class frmModifyPermissions
                 End If
 
 
-                If trvSelectedNode.Checked = True Then
+                If trvSelectedNode.Checked = True OrElse trvSelectedNode.ImageKey = "checked1" Then
                     _checkedCount = _checkedCount + 1
 
                 Else
@@ -508,7 +508,8 @@ Partial Public Class frmModifyPermissions
 
                 End If
 
-                If (trvSelectedNode.Checked = True) Then
+                i = trvSelectedNode.GetNodeCount(False)
+                If (trvSelectedNode.Checked = True) OrElse trvSelectedNode.ImageKey = "checked1" Then
 
                     _checkedCount = _checkedCount + i
 
