@@ -501,12 +501,12 @@ ErrHandler:
                         End If
                         Exit Sub
                     End If
-                    ' For a leaf, the count moves by one with the Checked state.
+                    ' For a leaf, the count moves by one with the check image or Checked state.
                     If objNode.GetNodeCount(False) = 0 Then
                         If gobjReportInfo.AllowDomainSelection Then
                             ReportHelpers.SetParentNodeChkImage(objNode)
                         End If
-                        If objNode.Checked = True Then
+                        If objNode.Checked = True OrElse objNode.ImageKey = "checked1" Then
                             _checkedCount = _checkedCount + 1
                         Else
                             _checkedCount = _checkedCount - 1
@@ -535,7 +535,8 @@ ErrHandler:
                                 End If
                             End If
                         End If
-                        If objNode.Checked = True Then
+                        modCount = CShort(objNode.GetNodeCount(False))
+                        If objNode.Checked = True OrElse objNode.ImageKey = "checked1" Then
                             _checkedCount = _checkedCount + modCount
                         Else
                             _checkedCount = _checkedCount - modCount
