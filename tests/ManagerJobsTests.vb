@@ -786,4 +786,40 @@ Public Class ManagerJobsTests
         DisposeOpenForms(mShell)
     End Sub
 
+    ''' <summary>The Modify Permissions window with its steps; each message box it shows is answered Yes.</summary>
+    Private Sub RunModifyPermissions(ByVal objSteps As Action(Of Form))
+        Dim tmrYes As New Timer With {.Interval = 300}
+        AddHandler tmrYes.Tick, Sub()
+                                    For Each frmBox As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm").ToList()
+                                        frmBox.DialogResult = DialogResult.Yes
+                                    Next
+                                End Sub
+        Using frmModify As Form = CType(Activator.CreateInstance(mShell.GetType("NTFSSECURITYMANAGEMENTSUITE.frmModifyPermissions")), Form)
+            frmModify.Show()
+            tmrYes.Start()
+            Try
+                objSteps(frmModify)
+            Finally
+                tmrYes.Stop()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ModifyPermissions_AllowingInheritanceThatFailsIsRecordedAsFailed()
+        ' A folder under Local Drives, Allow inheritance ticked; the ACL write is absent here.
+        RunModifyPermissions(Sub(frmModify As Form)
+                                 Dim objTree As TreeView = CType(Field(frmModify, "FolderTree"), TreeView)
+                                 objTree.SelectedNode = objTree.Nodes.Add("Local Drives", "Local Drives").Nodes.Add(mShare, "Share", "Folder", "Folder")
+                                 Dim chkInherit As CheckBox = CType(Field(frmModify, "InheritCheckBox"), CheckBox)
+                                 chkInherit.Checked = True
+                                 Run(frmModify, "OnInheritanceMouseClick", chkInherit, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                             End Sub)
+        Dim strHistory As String = HistoryTexts("PermissionsHistory")
+
+        Assert.Contains("|Allow Inheritance|", strHistory)
+        Assert.Contains("Task completed with the following errors.", strHistory)
+        Assert.DoesNotContain("Task Completed Successfully", strHistory)
+    End Sub
+
 End Class
