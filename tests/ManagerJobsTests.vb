@@ -822,4 +822,16 @@ Public Class ManagerJobsTests
         Assert.DoesNotContain("Task Completed Successfully", strHistory)
     End Sub
 
+    <Fact>
+    Public Sub ModifyPermissions_SpaceOnAnEmptiedPermissionGridDoesNothing()
+        RunModifyPermissions(Sub(frmModify As Form)
+                                 ' The reset and clear buttons empty the two permission grids.
+                                 Run(frmModify, "ResetPermissionPanel", frmModify, EventArgs.Empty)
+                                 Run(frmModify, "ClearPreviewRows", frmModify, EventArgs.Empty)
+                                 Run(frmModify, "OnPermissionKeyDown", Field(frmModify, "DomainsGrid"), New KeyEventArgs(Keys.Space))
+                                 Run(frmModify, "ToggleRightOnKeyDown", Field(frmModify, "PermissionsGrid"), New KeyEventArgs(Keys.Space))
+                                 Assert.Equal(0, CType(Field(frmModify, "DomainsGrid"), DataGridView).Rows.Count + CType(Field(frmModify, "PermissionsGrid"), DataGridView).Rows.Count)
+                             End Sub)
+    End Sub
+
 End Class
