@@ -42,8 +42,7 @@ Partial Public Class frmPermissionsModifier
 	Private WithEvents mobjupdateDialog As ProgressDialogController
 
 	''' <summary>
-	''' IsErrorFreeStatus and IsSearchLoaded live in different fields, but IsSearchLoaded and
-	''' IsDirectoryEnumerated share _isLoaded, so writing either one changes both.
+	''' IsErrorFreeStatus, IsSearchLoaded and IsDirectoryEnumerated each live in their own field.
 	''' </summary>
 	Public Property IsErrorFreeStatus() As Boolean
 		Get
@@ -72,15 +71,13 @@ Partial Public Class frmPermissionsModifier
 		End Set
 	End Property
 
-	''' <summary>
-	''' This reads and writes the same _isLoaded field as IsSearchLoaded.
-	''' </summary>
+	Private _isDirectoryEnumerated As Boolean
 	Public Property IsDirectoryEnumerated() As Boolean
 		Get
-			Return _isLoaded
+			Return _isDirectoryEnumerated
 		End Get
 		Set
-			_isLoaded = Value
+			_isDirectoryEnumerated = Value
 		End Set
 	End Property
 
