@@ -644,8 +644,8 @@ Errorhandler:
                     ' started, because that step gets no arguments.
                     _profileShares = objList
                     objStatusUpdater.StartProcess(Nothing, "AddTargetProfileShares", Nothing)
-                    ' Cancel is enabled only if the grid already has rows.
-                    If TargetGrid.Rows.Count <> 0 Then CancelButton.Enabled = True
+                    ' Cancel is enabled only if the grid holds a target beside the link row.
+                    If TargetGrid.Rows.Count > 1 Then CancelButton.Enabled = True
                 End If
 
             End If
