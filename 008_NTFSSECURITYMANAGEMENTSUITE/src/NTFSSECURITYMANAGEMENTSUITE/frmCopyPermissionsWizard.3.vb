@@ -329,8 +329,9 @@ Partial Public Class FrmCopyPermissionsWizard
 
                     If WizardTabs.SelectedTab.Text = "1" Then
                         Dim oError As New Object
-                        ' The flag is set here only when the source grid has no rows at all.
-                        If SourceGrid.Rows.Count = 0 Then
+                        ' The flag is set here only when the source grid holds no share beside
+                        ' its link row.
+                        If SourceGrid.Rows.Count <= 1 Then
                             ReportHelpers.IsInputAlreadyGiven = True
                         End If
                     End If
