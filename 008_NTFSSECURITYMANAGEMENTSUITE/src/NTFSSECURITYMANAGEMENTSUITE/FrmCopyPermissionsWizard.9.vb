@@ -220,7 +220,8 @@ Partial Public Class FrmCopyPermissionsWizard
                         ' Takes the server from a UNC path. For "\\srv01\share", InStr finds the
                         ' backslash at position 8, so Mid(path, 3, 5) gives "srv01". A path with
                         ' no backslash after the server makes the length negative. Mid then fails
-                        ' and strServerName keeps the previous row's value.
+                        ' and strServerName stays empty for that row.
+                        strServerName = String.Empty
                         strServerName = Mid(strFolderPath, 3, InStr(3, strFolderPath, "\") - 3)
                         ' The row's Tag holds the folder's domain name.
                         SFDomain = objsourceFolder.Rows(rowcount).Tag
@@ -324,6 +325,7 @@ Partial Public Class FrmCopyPermissionsWizard
                 For rowcount = 0 To objsourceFolder.Rows.Count - 1
                     If objsourceFolder.Rows(rowcount).Cells(0).Value <> "Click here to add shared folder" Then
                         strFolderPath = objsourceFolder.Rows(rowcount).Cells(0).Value
+                        strServerName = String.Empty
                         strServerName = Mid(strFolderPath, 3, InStr(3, strFolderPath, "\") - 3)
                         SFDomain = objsourceFolder.Rows(rowcount).Tag
                         'using sharedFolderInfo instance and through chash to get the user specified values in the scope window
