@@ -325,8 +325,8 @@ Partial Public Class frmApplyCAP
             AceTypeNames.Add("SP", "Central Policy ID")
             AceTypeNames.Add("XA", "Access Allowed Callback")
             AceTypeNames.Add("XD", "Access Denied Callback")
-            AceTypeNames.Add("XU", "Access Allowed Object Callback")
-            AceTypeNames.Add("ZA", "Audit Callback")
+            AceTypeNames.Add("XU", "Audit Callback")
+            AceTypeNames.Add("ZA", "Access Allowed Object Callback")
 
             'Inheritance Segment
             AceFlagNames.Add("CI", "Container Inherit")
