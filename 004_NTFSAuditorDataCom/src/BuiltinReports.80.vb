@@ -271,9 +271,9 @@ Partial Public Class BuiltinReports
                         outputString = outputString & Seperator2 & "Inheritance: " & AceFlagNames.Item(parts(1)) & Seperator
                     End If
 
-                    ' A two-character field is a single string right such as FA, so the Step 2
-                    ' loop runs only once, with j = 0.
-                    If (parts(2).Length() = 2) Then
+                    ' A field without a "0x" prefix holds two-letter rights such as FA or FRFX,
+                    ' read in pairs by the Step 2 loop.
+                    If (parts(2).Length() = 2) OrElse Not parts(2).StartsWith("0x", StringComparison.OrdinalIgnoreCase) Then
                         For j = 0 To parts(2).Length() - 1 Step 2
 
                             val = parts(2).Substring(j, 2)
@@ -292,9 +292,8 @@ Partial Public Class BuiltinReports
                         ' don't suppress this one's.
                         rightslist.Clear()
                         Dim fileRight1 As String = parts(2).Substring(0, parts(2).Length())
-                        ' Any rights field longer than two characters is read as base 16. A "0x"
-                        ' prefix is accepted, and a value that isn't hex makes Convert.ToInt32
-                        ' throw out of this method.
+                        ' A rights field starting with "0x" is read as base 16, and a value that
+                        ' isn't hex after it makes Convert.ToInt32 throw out of this method.
                         Dim permissionno As Integer = Convert.ToInt32(fileRight1, 16)
                         Dim finalright As String = ""
                         For Each ruleval As String In AccessMaskOrder
@@ -460,8 +459,8 @@ Partial Public Class BuiltinReports
             Dim sSp As Short
             sSp = 90 - Len(aObjectName & "-" & aFunctionName)
 
-            Print(iFileNo, String.Format(Month(Now()), "0#") & "-" & String.Format(Now.Day, "0#") & "-" & String.Format(Year(Now()), "####"))
-            Print(iFileNo, " " & String.Format(Hour(Now()), "0#") & ":" & String.Format(Minute(Now()), "0#") & ":" & String.Format(Second(Now()), "0#"))
+            Print(iFileNo, Format(Month(Now()), "0#") & "-" & Format(Now.Day, "0#") & "-" & Format(Year(Now()), "####"))
+            Print(iFileNo, " " & Format(Hour(Now()), "0#") & ":" & Format(Minute(Now()), "0#") & ":" & Format(Second(Now()), "0#"))
             PrintLine(iFileNo, Space(3) & aObjectName & "-" & aFunctionName, vbTab, aErrorNumber, vbTab, aErrorMessage)
 CloseFile:
             If iFileNo Then FileClose(iFileNo)
@@ -535,7 +534,7 @@ ErrorHandler:
                             If (AceFlagNames.ContainsKey(parts(1))) Then
                                 outputString = outputString & "Inheritance: " & AceFlagNames.Item(parts(1)) & "#"
                             End If
-                            If (parts(2).Length() = 2) Then
+                            If (parts(2).Length() = 2) OrElse Not parts(2).StartsWith("0x", StringComparison.OrdinalIgnoreCase) Then
                                 rightslist.Clear()
                                 For j = 0 To parts(2).Length() - 1 Step 2
 
@@ -548,8 +547,8 @@ ErrorHandler:
                                         End If
 
                                     End If
-                                    outputString = outputString & "#"
                                 Next
+                                outputString = outputString & "#"
                             ElseIf (parts(2).Length() > 2) Then
                                 rightslist.Clear()
                                 Dim fileRight1 As String = parts(2).Substring(0, parts(2).Length())
