@@ -32,8 +32,8 @@ Partial Public Module mGlob
 
         Print(FileNumber, "Date and Time:")
         ' Dates are written month-day-year, followed by the time on the same line.
-        Print(FileNumber, String.Format(Month(Now), "0#") & "-" & String.Format(DateAndTime.Day(Now), "0#") & "-" & String.Format(Year(Now), "####"))
-        PrintLine(FileNumber, " " & String.Format(Hour(Now), "0#") & ":" & String.Format(Minute(Now), "0#") & ":" & String.Format(Second(Now), "0#")) ' Right justify string in field.
+        Print(FileNumber, Format(Month(Now), "0#") & "-" & Format(DateAndTime.Day(Now), "0#") & "-" & Format(Year(Now), "####"))
+        PrintLine(FileNumber, " " & Format(Hour(Now), "0#") & ":" & Format(Minute(Now), "0#") & ":" & Format(Second(Now), "0#")) ' Right justify string in field.
 
         PrintLine(FileNumber, "Folder\File path:" & Space(1) & path)
 
@@ -71,8 +71,8 @@ ERR:
         End If
 
         Print(FileNumber, "Date and Time:")
-        Print(FileNumber, String.Format(Month(Now), "0#") & "-" & String.Format(DateAndTime.Day(Now), "0#") & "-" & String.Format(Year(Now), "####"))
-        PrintLine(FileNumber, " " & String.Format(Hour(Now), "0#") & ":" & String.Format(Minute(Now), "0#") & ":" & String.Format(Second(Now), "0#")) ' Right justify string in field.
+        Print(FileNumber, Format(Month(Now), "0#") & "-" & Format(DateAndTime.Day(Now), "0#") & "-" & Format(Year(Now), "####"))
+        PrintLine(FileNumber, " " & Format(Hour(Now), "0#") & ":" & Format(Minute(Now), "0#") & ":" & Format(Second(Now), "0#")) ' Right justify string in field.
 
         PrintLine(FileNumber, "Folder\File path:" & Space(1) & path)
 
@@ -107,8 +107,8 @@ ERR:
         End If
 
         Print(FileNumber, "Date and Time:")
-        Print(FileNumber, String.Format(Month(Now), "0#") & "-" & String.Format(DateAndTime.Day(Now), "0#") & "-" & String.Format(Year(Now), "####"))
-        PrintLine(FileNumber, " " & String.Format(Hour(Now), "0#") & ":" & String.Format(Minute(Now), "0#") & ":" & String.Format(Second(Now), "0#")) ' Right justify string in field.
+        Print(FileNumber, Format(Month(Now), "0#") & "-" & Format(DateAndTime.Day(Now), "0#") & "-" & Format(Year(Now), "####"))
+        PrintLine(FileNumber, " " & Format(Hour(Now), "0#") & ":" & Format(Minute(Now), "0#") & ":" & Format(Second(Now), "0#")) ' Right justify string in field.
 
         PrintLine(FileNumber, "Folder\File path:" & Space(1) & path)
 
@@ -138,8 +138,8 @@ ERR:
         PrintLine(FileNumber, "Template Name:" & Space(1) & Reportname)
 
         Print(FileNumber, "Date and Time:")
-        Print(FileNumber, String.Format(Month(Now), "0#") & "-" & String.Format(DateAndTime.Day(Now), "0#") & "-" & String.Format(Year(Now), "####"))
-        PrintLine(FileNumber, " " & String.Format(Hour(Now), "0#") & ":" & String.Format(Minute(Now), "0#") & ":" & String.Format(Second(Now), "0#")) ' Right justify string in field.
+        Print(FileNumber, Format(Month(Now), "0#") & "-" & Format(DateAndTime.Day(Now), "0#") & "-" & Format(Year(Now), "####"))
+        PrintLine(FileNumber, " " & Format(Hour(Now), "0#") & ":" & Format(Minute(Now), "0#") & ":" & Format(Second(Now), "0#")) ' Right justify string in field.
 
         PrintLine(FileNumber, "Folder\File path:")
         Dim data As String
@@ -187,8 +187,8 @@ ERR:
         PrintLine(FileNumber, "")
         PrintLine(FileNumber, "<Inheritance Change>")
         Print(FileNumber, "Date Time:")
-        Print(FileNumber, String.Format(Month(Now), "0#") & "-" & String.Format(DateAndTime.Day(Now), "0#") & "-" & String.Format(Year(Now), "####"))
-        PrintLine(FileNumber, " " & String.Format(Hour(Now), "0#") & ":" & String.Format(Minute(Now), "0#") & ":" & String.Format(Second(Now), "0#")) ' Right justify string in field.
+        Print(FileNumber, Format(Month(Now), "0#") & "-" & Format(DateAndTime.Day(Now), "0#") & "-" & Format(Year(Now), "####"))
+        PrintLine(FileNumber, " " & Format(Hour(Now), "0#") & ":" & Format(Minute(Now), "0#") & ":" & Format(Second(Now), "0#")) ' Right justify string in field.
         PrintLine(FileNumber, "Folder\File path:" & Space(1) & path)
         PrintLine(FileNumber, Space(1) & inheritancetask & " Was Applied")
 CLOSEFILE:
