@@ -50,9 +50,9 @@ Partial Public Module mGlob
             ' Print does not end the line, so the label, the date and the time written by the
             ' PrintLine below share one line.
             Print(logfilenumnew, "Date Time:")
-            Print(logfilenumnew, string.Format(Month(Now), "0#") & "-" & string.Format(DateAndTime.Day(Now), "0#") & "-" & string.Format(Year(Now), "####"))
+            Print(logfilenumnew, Format(Month(Now), "0#") & "-" & Format(DateAndTime.Day(Now), "0#") & "-" & Format(Year(Now), "####"))
 
-            PrintLine(logfilenumnew, " " & string.Format(Hour(Now), "0#") & ":" & string.Format(Minute(Now), "0#") & ":" & string.Format(Second(Now), "0#"))
+            PrintLine(logfilenumnew, " " & Format(Hour(Now), "0#") & ":" & Format(Minute(Now), "0#") & ":" & Format(Second(Now), "0#"))
 
             PrintLine(logfilenumnew, "Folder\File path:")
 
@@ -154,9 +154,9 @@ Partial Public Module mGlob
             End If
 
             Print(logfilenumnew, "Date Time:")
-            Print(logfilenumnew, string.Format(Month(Now), "0#") & "-" & string.Format(DateAndTime.Day(Now), "0#") & "-" & string.Format(Year(Now), "####"))
+            Print(logfilenumnew, Format(Month(Now), "0#") & "-" & Format(DateAndTime.Day(Now), "0#") & "-" & Format(Year(Now), "####"))
 
-            PrintLine(logfilenumnew, " " & string.Format(Hour(Now), "0#") & ":" & string.Format(Minute(Now), "0#") & ":" & string.Format(Second(Now), "0#"))
+            PrintLine(logfilenumnew, " " & Format(Hour(Now), "0#") & ":" & Format(Minute(Now), "0#") & ":" & Format(Second(Now), "0#"))
 
             PrintLine(logfilenumnew, "Selected options:")
 
@@ -281,9 +281,9 @@ Partial Public Module mGlob
         PrintLine(logfilenumnew, "Template Name:" & Space(1) & Reportname)
 
         Print(logfilenumnew, "Date and Time:")
-        Print(logfilenumnew, string.Format(Month(Now), "0#") & "-" & string.Format(DateAndTime.Day(Now), "0#") & "-" & string.Format(Year(Now), "####"))
+        Print(logfilenumnew, Format(Month(Now), "0#") & "-" & Format(DateAndTime.Day(Now), "0#") & "-" & Format(Year(Now), "####"))
 
-        PrintLine(logfilenumnew, " " & string.Format(Hour(Now), "0#") & ":" & string.Format(Minute(Now), "0#") & ":" & string.Format(Second(Now), "0#"))
+        PrintLine(logfilenumnew, " " & Format(Hour(Now), "0#") & ":" & Format(Minute(Now), "0#") & ":" & Format(Second(Now), "0#"))
 
         PrintLine(logfilenumnew, "Selected options:")
 
