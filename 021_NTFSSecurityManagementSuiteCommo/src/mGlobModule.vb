@@ -248,8 +248,8 @@ Partial Public Module mGlob
 
         ' Each entry is one line: date, time, three spaces, "object-function", then a tab, the
         ' error number, a tab and the message.
-        Print(FF, String.Format(Month(Now), "0#") & "-" & String.Format(DateAndTime.Day(Now), "0#") & "-" & String.Format(Year(Now), "####"))
-        Print(FF, " " & String.Format(Hour(Now), "0#") & ":" & String.Format(Minute(Now), "0#") & ":" & String.Format(Second(Now), "0#"))
+        Print(FF, Format(Month(Now), "0#") & "-" & Format(DateAndTime.Day(Now), "0#") & "-" & Format(Year(Now), "####"))
+        Print(FF, " " & Format(Hour(Now), "0#") & ":" & Format(Minute(Now), "0#") & ":" & Format(Second(Now), "0#"))
         PrintLine(FF, Space(3) & aObjectName & "-" & aFunctionName & vbTab & aErrorNumber & vbTab & aErrorMessage)
 
 
