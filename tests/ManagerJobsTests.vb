@@ -352,6 +352,33 @@ Public Class ManagerJobsTests
     End Sub
 
     <Fact>
+    Public Sub Revoke_AnOrphanedSidUncheckedOnReopeningTheScreenIsNoLongerChosen()
+        Dim strSid1 As String = "S-1-5-21-1-2-3-1001", strSid2 As String = "S-1-5-21-1-2-3-1002"
+        Dim lstChosen As List(Of String) = Nothing
+        Dim objRevoke As New Dictionary(Of String, Action(Of Form)) From {
+            {"RevokePermissionWizard", Sub(frmWizard As Form)
+                                           CType(Field(frmWizard, "AccountModeRadioButton"), RadioButton).Checked = True
+                                           Click(frmWizard, "cmdCancel")
+                                           CType(Field(frmWizard, "SourceGrid"), DataGridView).Rows.Add(mShare, "", "")
+                                           Click(frmWizard, "cmdCancel")
+                                           CType(Field(frmWizard, "ScheduleRadioButton"), RadioButton).Checked = True
+                                           ' What an earlier visit to the screen found and chose (no ACLs to scan here).
+                                           CObj(frmWizard).OrphanedSID = New List(Of String) From {strSid1, strSid2}
+                                           CObj(frmWizard).SelectedOrphanedSID = New List(Of String) From {strSid1, strSid2}
+                                           Click(frmWizard, "ImportButton")
+                                           lstChosen = CObj(frmWizard).SelectedOrphanedSID
+                                           frmWizard.Visible = False
+                                       End Sub},
+            {"frmOrphanedSID", Sub(frmOrphaned As Form)
+                                   CType(Field(frmOrphaned, "OrphanedSidListView"), ListView).Items(1).Checked = False
+                                   Click(frmOrphaned, "OkButton")
+                               End Sub}}
+        RunTask("RevokePermissions", objRevoke)
+
+        Assert.Equal({strSid1}, lstChosen)
+    End Sub
+
+    <Fact>
     Public Sub Revoke_SelectedAccountsAndPermissionsReachTheRemovalWithTheirAccessTypeAndScope()
         Dim strShare2 As String = mShare & "2"
         Directory.CreateDirectory(strShare2)
