@@ -707,6 +707,9 @@ L_All_Set:
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmApplyCAPWizard", "save search")
+            Cursor.Current = Cursors.Default
+            NextButton.Enabled = True
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
