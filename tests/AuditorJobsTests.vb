@@ -354,19 +354,23 @@ Public Class AuditorJobsTests
         Assert.DoesNotContain("Enter the name of a server (All Shares)", lstFolderRows)
     End Sub
 
-    ''' <summary>The power search job as a user runs it on a share of this computer, saving it under a name.</summary>
-    Private Function RunPowerSearch(ByVal strShare As String, ByVal strName As String) As Form
-        Return RunTask("PermissionPowerSearch", Sub(frmWizard)
-                                                    CType(Field(frmWizard, "txtFolderPath"), TextBox).Text = strShare
-                                                    Call_(frmWizard, "AddFolderButton_Click", Nothing, EventArgs.Empty)
-                                                    ' The row Add Folder makes once the share answers (absent here).
-                                                    Call_(frmWizard, "AddShareRow", Field(frmWizard, "GridFolderList"), strShare, Field(frmWizard, "_selectedShares"), "WORKGROUP")
-                                                    For intStep As Integer = 1 To 4
-                                                        Call_(frmWizard, "NextButton_Click", Nothing, EventArgs.Empty)
-                                                    Next
-                                                    CType(Field(frmWizard, "ExcludeTextBox"), TextBox).Text = strName
-                                                    Call_(frmWizard, "NextButton_Click", Nothing, EventArgs.Empty)
-                                                End Sub)
+    ''' <summary>
+    ''' The power search job as a user runs it on a share of this computer, saving it under a name;
+    ''' onFolderStep acts on the folder step once the share is listed.
+    ''' </summary>
+    Private Function RunPowerSearch(ByVal strShare As String, ByVal strName As String, Optional ByVal strTask As String = "PermissionPowerSearch", Optional ByVal onFolderStep As Action(Of Form) = Nothing) As Form
+        Return RunTask(strTask, Sub(frmWizard)
+                                    CType(Field(frmWizard, "txtFolderPath"), TextBox).Text = strShare
+                                    Call_(frmWizard, "AddFolderButton_Click", Nothing, EventArgs.Empty)
+                                    ' The row Add Folder makes once the share answers (absent here).
+                                    Call_(frmWizard, "AddShareRow", Field(frmWizard, "GridFolderList"), strShare, Field(frmWizard, "_selectedShares"), "WORKGROUP")
+                                    If onFolderStep IsNot Nothing Then onFolderStep(frmWizard)
+                                    For intStep As Integer = 1 To 4
+                                        Call_(frmWizard, "NextButton_Click", Nothing, EventArgs.Empty)
+                                    Next
+                                    CType(Field(frmWizard, "ExcludeTextBox"), TextBox).Text = strName
+                                    Call_(frmWizard, "NextButton_Click", Nothing, EventArgs.Empty)
+                                End Sub, Function(f) TypeOf f Is frmFolderSearchPattern)
     End Function
 
     <Fact>
@@ -638,6 +642,36 @@ Public Class AuditorJobsTests
                                           End Sub)
         Assert.Equal(New String() {"Select atleast one shared Folder"}, mMessages.ToArray())
         Assert.Equal(", [SID]", objInfo.CustomFields)
+    End Sub
+
+    ''' <summary>
+    ''' The sub-folder patterns of a power search: one added in the pattern dialog with OK is saved
+    ''' with the search; one added the next time and cancelled is not, and the first one stays.
+    ''' </summary>
+    <Fact>
+    Public Sub PermissionPowerSearch_SavesThePatternGivenWithOkAndNotTheCancelledOne()
+        Dim intDialog As Integer = 0
+        Dim tmrDialog As New Timer With {.Interval = 50}
+        AddHandler tmrDialog.Tick, Sub()
+                                       Dim frmDialog As Form = Application.OpenForms.OfType(Of frmFolderSearchPattern)().FirstOrDefault(Function(f) f.Visible)
+                                       If frmDialog Is Nothing Then Exit Sub
+                                       tmrDialog.Stop()
+                                       intDialog += 1
+                                       CType(Field(frmDialog, "StartTextBox"), TextBox).Text = If(intDialog = 1, "tmp", "old")
+                                       Call_(frmDialog, "btnAddStart_Click", Nothing, EventArgs.Empty)
+                                       Call_(frmDialog, If(intDialog = 1, "cmdOK_Click", "cmdCancel_Click"), Nothing, EventArgs.Empty)
+                                   End Sub
+        RunPowerSearch(LocalShare, "Shares of localhost", onFolderStep:=Sub(frmWizard)
+                                                                           For intTimes As Integer = 1 To 2
+                                                                               tmrDialog.Start()
+                                                                               Call_(frmWizard, "OpenSearchPatternDialog", Nothing, EventArgs.Empty)
+                                                                           Next
+                                                                       End Sub)
+
+        Dim strWhere As String = " from [tblPowerSearchFolderSearchoption] where [TaskName] = 'Shares of localhost'"
+        Assert.Equal(2, intDialog)
+        Assert.Equal(1, CInt(Scalar(DataHandler.DbName("Power Search"), "Select count(*)" & strWhere)))
+        Assert.Equal("tmp", Scalar(DataHandler.DbName("Power Search"), "Select [SearchStartString]" & strWhere))
     End Sub
 
 End Class
