@@ -674,4 +674,18 @@ Public Class AuditorJobsTests
         Assert.Equal("tmp", Scalar(DataHandler.DbName("Power Search"), "Select [SearchStartString]" & strWhere))
     End Sub
 
+    ''' <summary>An auditing (SACL) search saved by its wizard runs from the saved searches as a SACL search.</summary>
+    <Fact>
+    Public Sub SavedPowerSearch_RunsAnAuditingSearchAsSacl()
+        RunPowerSearch(LocalShare, "Audit of localhost", "SACLPowerSearch").MdiChildren.Single().Dispose()
+        Dim frmMain As Form = RunTask("SavedPowerSearch", Sub(frmSaved)
+                                                             CType(Field(frmSaved, "lstSavedReports"), ListView).Items(0).Selected = True
+                                                             Call_(frmSaved, "cmdGenerate_Click", Nothing, EventArgs.Empty)
+                                                         End Sub)
+
+        Dim objInfo As BuiltinReportSelectionInfo = CType(frmMain.MdiChildren.Single(), frmPowerSearchReports).BRSelectionInfoObject
+        Assert.Equal("Audit of localhost", objInfo.SearchReportName)
+        Assert.Equal("SACL", objInfo.ACEType)
+    End Sub
+
 End Class
