@@ -688,4 +688,25 @@ Public Class AuditorJobsTests
         Assert.Equal("SACL", objInfo.ACEType)
     End Sub
 
+    ''' <summary>
+    ''' A saved search whose folders are gone is not run: Run leaves the saved searches open
+    ''' instead of closing them with OK (as the main window opens them).
+    ''' </summary>
+    <Fact>
+    Public Sub SavedPowerSearch_WithItsFoldersGoneIsNotRun()
+        RunPowerSearch(LocalShare, "Shares of localhost").MdiChildren.Single().Dispose()
+        RunnerTests.Execute(DataHandler.DbName("Power Search"), "Delete from [tblSharedFoldersList] where [TaskName] = 'Shares of localhost'")
+        Dim frmSaved As New frmSearchMain With {.MObjReportInfo = New BuiltinReportSelectionInfo(), .MobjAuditInfo = New AuditInfoSelection()}
+        Dim dlgResult As DialogResult
+        Dim blnOpen As Boolean
+        RunAndDrive(MainWindow(), Sub() dlgResult = frmSaved.ShowDialog(), Sub(f)
+                                                                            CType(Field(f, "lstSavedReports"), ListView).Items(0).Selected = True
+                                                                            Call_(f, "cmdGenerate_Click", Nothing, EventArgs.Empty)
+                                                                            blnOpen = f.Visible
+                                                                        End Sub)
+
+        Assert.True(blnOpen)
+        Assert.NotEqual(DialogResult.OK, dlgResult)
+    End Sub
+
 End Class
