@@ -174,19 +174,21 @@ Partial Public Class frmCompareShares
         End If
 
         ' The enumeration dialog runs only while the placeholder is present, with the node Name as
-        ' the folder path. The icon changes only if enumeration succeeded, but the placeholder is
-        ' removed either way. Exit Sub keeps folder nodes out of the server checks below.
+        ' the folder path. The icon changes only if enumeration succeeded, and the placeholder
+        ' stays when listing the folder failed, so a later expand tries again. Exit Sub keeps
+        ' folder nodes out of the server checks below.
         If _currentNode.ImageKey = "Folder" Or _currentNode.ImageKey = "File" Then
             If _currentNode.Nodes.ContainsKey("#FOLDER#") = True Then
                 _currentFolderName = _currentNode.Name
                 _lastPath = _currentFolderName
+                _folderListingFailed = False
                 ShowEnumerationDialog()
                 If IsDirectoryEnumerated = True Then
                     _currentNode.ImageKey = "Openfolder"
                     _currentNode.SelectedImageKey = "Openfolder"
                 End If
 
-                _currentNode.Nodes.Item("#FOLDER#").Remove()
+                If Not _folderListingFailed Then _currentNode.Nodes.Item("#FOLDER#").Remove()
             Else
                 _currentNode.ImageKey = "Openfolder"
                 _currentNode.SelectedImageKey = "Openfolder"
