@@ -362,7 +362,7 @@ errHand_Render:
 
         KeyAscii = Asc(e.KeyChar)
         If KeyAscii = 13 Then AddShare(AddButton, New EventArgs())
-        e.KeyChar = Chr(KeyAscii)
+        e.KeyChar = ChrW(AscW(e.KeyChar))
         If KeyAscii = 0 Then e.Handled = True
     End Sub
 
