@@ -81,6 +81,7 @@ Partial Public Class frmManageSharePermissionWizard
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, ex.Message, MODULE_NAME, "SavePermissionForExistingAccountsDB")
+            Throw
         Finally
             ' Closing again here also releases the recordset and connection when an exception
             ' leaves the loop early.
@@ -167,6 +168,7 @@ Partial Public Class frmManageSharePermissionWizard
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, ex.Message, MODULE_NAME, "SaveAllAccountsIntoDB")
+            Throw
         Finally
             ReportHelpers.CloseRecordset(rs, True)
             ReportHelpers.CloseConnection(cn)
@@ -231,6 +233,7 @@ Partial Public Class frmManageSharePermissionWizard
             ReportHelpers.CloseConnection(cn)
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, ex.Message, MODULE_NAME, "SaveAllAccountsIntoDB")
+            Throw
         Finally
             ReportHelpers.CloseRecordset(rs, True)
             ReportHelpers.CloseConnection(cn)
