@@ -72,9 +72,10 @@ Partial Public Class frmManageSharePermissionWizard
                 ReportHelpers.CloseConnection(pDB)
             End If
         Catch ex As Exception
-            ' Errors are logged and not rethrown, so the caller cannot tell that rows were left
-            ' unsaved.
+            ' Errors are logged and rethrown, so the caller does not finish as if the rows were
+            ' saved.
             mGlob.WriteToLog(Err.Number, ex.Message, MODULE_NAME, "SaveAllAccountsIntoDB")
+            Throw
         Finally
             ' Also closes the recordset and connection when an exception skips the closes inside
             ' the Try block.
