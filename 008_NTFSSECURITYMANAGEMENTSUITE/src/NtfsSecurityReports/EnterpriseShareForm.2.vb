@@ -80,9 +80,9 @@ AddReportNode:
                     Dim reportName = VB.Mid(gobjReportInfo.ReportName, VB.InStr(gobjReportInfo.ReportName, "|") + 1)
                     tvwApplyToReports.Nodes.Add(reportName, reportClassName)
                 Else
-                    ' Without a bar the node gets only text, so its Name, which is read later as
-                    ' the report key, is not set from the report name.
-                    tvwApplyToReports.Nodes.Add(gobjReportInfo.ReportName)
+                    ' Without a bar the whole report name is both the node's Name, which is read
+                    ' later as the report key, and its text.
+                    tvwApplyToReports.Nodes.Add(gobjReportInfo.ReportName, gobjReportInfo.ReportName)
                 End If
             End If
 
@@ -101,7 +101,7 @@ AddReportNode:
                 End If
 
                 ' Runs only after the check above has found at least one checked node with a tag.
-                RefreshSelectedTree(tvwEnterprise, gobjReportInfo.IsStandardReport)
+                RefreshSelectedTree(IIf(MainTabs.SelectedIndex = 0, tvwEnterprise, ReportTreeView), gobjReportInfo.IsStandardReport)
             End If
 
             If gobjReportInfo.IsDomainReport Then
@@ -221,13 +221,12 @@ AddReportNode:
                                         If gobjReportInfo.IsPermissionsReport Then
                                             Dim reportKey As String = String.Empty
                                             Dim nodeIndex As Integer
-                                            ' The loop leaves reportKey set to the Name of the
-                                            ' last node in the tree.
+                                            ' The option is saved under the Name of each node in
+                                            ' the tree in turn.
                                             For nodeIndex = 0 To tvwApplyToReports.Nodes.Count - 1
                                                 reportKey = tvwApplyToReports.Nodes(nodeIndex).Name
+                                                ReportHelpers.SaveReportHostInputOption(reportKey, Nothing, True, _hostInputOption, profileName, profileType)
                                             Next
-
-                                            ReportHelpers.SaveReportHostInputOption(reportKey, Nothing, True, _hostInputOption, profileName, profileType)
                                         End If
 
                                     End If
