@@ -94,14 +94,13 @@ Partial Friend Class EnterpriseSelectionForm
             Dim strReportName As String
             Dim strSubReportName As String
             ' A name like "Access|Summary" becomes a node keyed "Summary" with the text "Access".
-            ' A name without "|" gives a node with no key, which matters where Nodes(i).Name is
-            ' read further down.
+            ' A name without "|" is both the key, read further down as Nodes(i).Name, and the text.
             If InStr(gobjReportInfo.ReportName, "|") <> 0 Then
                 strReportName = Mid(gobjReportInfo.ReportName, 1, InStr(gobjReportInfo.ReportName, "|") - 1)
                 strSubReportName = Mid(gobjReportInfo.ReportName, InStr(gobjReportInfo.ReportName, "|") + 1)
                 tvwApplyToReports.Nodes.Add(strSubReportName, strReportName)
             Else
-                tvwApplyToReports.Nodes.Add(gobjReportInfo.ReportName)
+                tvwApplyToReports.Nodes.Add(gobjReportInfo.ReportName, gobjReportInfo.ReportName)
             End If
         End If
 
@@ -231,12 +230,11 @@ Partial Friend Class EnterpriseSelectionForm
                                 If gobjReportInfo.IsPermissionsReport = True Then
                                     Dim strStoredReportName As String = String.Empty
                                     Dim i As Integer
-                                    ' Only the last node's key survives the loop, so the option is
-                                    ' stored under that one report name.
+                                    ' The option is stored under each node's key in turn.
                                     For i = 0 To tvwApplyToReports.Nodes.Count - 1
                                         strStoredReportName = tvwApplyToReports.Nodes(i).Name
+                                        SaveReportHostInputOption(strStoredReportName, Nothing, True, _hostInputOption, strScanProfileName, HostInputOptionFromScanProfile)
                                     Next
-                                    SaveReportHostInputOption(strStoredReportName, Nothing, True, _hostInputOption, strScanProfileName, HostInputOptionFromScanProfile)
                                 End If
                             End If
                         End If
