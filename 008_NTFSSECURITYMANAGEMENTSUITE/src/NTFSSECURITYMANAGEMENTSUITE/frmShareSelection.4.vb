@@ -398,10 +398,11 @@ Partial Public Class frmShareSelection
         If _ignoreKeyboardSelection Then _ignoreKeyboardSelection = False : Exit Sub
 
         If (TVClickedNode.Text = "Add new profile" And TVClickedNode.Tag = "Share") Then
-            Dim FrmShareProf As New frmShareProfile
+            Dim FrmShareProf As frmShareProfile
             Call ResetPreviousItems(ShareProfObject)
             FrmShareProf = New frmShareProfile(ShareProfObject)
             FrmShareProf.ShowDialog()
+            FrmShareProf.Dispose()
             ' On OK the profile list is rebuilt and the handler stops. On cancel it falls through
             ' and handles the clicked node like any other.
             If FrmShareProf.DialogResult = Windows.Forms.DialogResult.OK Then
