@@ -26,11 +26,12 @@ Partial Friend Class frmEnterpriseWithShares
                 Exit Sub
             Else
                 If oCurrentNode.Text = "Click here to Add Shares in Scan Profiles" Then
-                    Dim oShareProfile As New NTFSSuiteDomainScanner.frmShareProfile
+                    Dim oShareProfile As NTFSSuiteDomainScanner.frmShareProfile
                     Dim PreviousItems As NTFSSuiteDomainScanner.ShareProfileInfo
                     ResetPreviousItems(PreviousItems)
                     oShareProfile = New NTFSSuiteDomainScanner.frmShareProfile(PreviousItems)
                     oShareProfile.ShowDialog()
+                    oShareProfile.Dispose()
                     ' The tree is reloaded only on OK. On cancel, execution falls through to the
                     ' normal click handling for this node.
                     If oShareProfile.DialogResult = Windows.Forms.DialogResult.OK Then
