@@ -292,6 +292,7 @@ Public Class frmVulnerabilitiesReports
                     Next
                 End If
 
+                ReportHelpers.LockWindowUpdate(0)
                 txtStatus.Visible = False
 
                 txtCurrentlyProcessedFolderName.Visible = False
@@ -507,6 +508,7 @@ Public Class frmVulnerabilitiesReports
                 End If
                 InputExportSettings.SQLQueryList = InputExportSettings.SQLQueryList.Distinct().ToList()
             End If
+            ReportHelpers.LockWindowUpdate(0)
         End If
 
 
