@@ -248,7 +248,7 @@ Private Sub LoadScheduleNodes(ByRef ptvwTview As Object, ByVal lstrDomain As Str
                                                 ' Nodes.Find matches this key, not the text, at
                                                 ' every level.
                                                 lstrHostName = "D" & rsdomHos("Domain Name").value & "\" & rsdomHos("Host Name").value
-                                                Dim lvNode As System.Windows.Forms.TreeNode
+                                                Dim lvNode As System.Windows.Forms.TreeNode = Nothing
                                                 lvNode = ptvwTview.Nodes.Find(lstrHostName, True)(0)
                                                 If Not lvNode Is Nothing Then
                                                     lvNode.Checked = False
@@ -280,10 +280,18 @@ Private Sub LoadScheduleNodes(ByRef ptvwTview As Object, ByVal lstrDomain As Str
                                 Loop
                             End If
                         End If
-                        Call ReportHelpers.CloseRecordset(rsSchedules, True)
+                        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                            Call ReportHelpers.CloseRecordset(rsSchedules, True)
+                        Else
+                            Call ReportHelpers.CloseRecordsetEx(rsSchedules)
+                        End If
                     
                     End If
-                    Call ReportHelpers.CloseConnection(cnSchedules)
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                        Call ReportHelpers.CloseConnection(cnSchedules)
+                    Else
+                        Call ReportHelpers.CloseDBConnectionEx(cnSchedules)
+                    End If
                 End If
                 ReportHelpers.LockWindowUpdate(0)
 	    
