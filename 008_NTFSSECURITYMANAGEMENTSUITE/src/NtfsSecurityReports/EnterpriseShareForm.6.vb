@@ -103,6 +103,7 @@ Partial Friend Class frmEnterpriseWithShares
                                             ' host; for domain CORP and host PC1 the key is
                                             ' "DCORP\PC1".
                                             sNodeName = "D" & rsObjectToSummaryDomainHosts("Domain Name").value & "\" & rsObjectToSummaryDomainHosts("Host Name").value
+                                            srcNode = Nothing
                                             srcNode = CType(treeObject.Nodes.Find(sNodeName, True)(0), System.Windows.Forms.TreeNode)
 
                                             If (srcNode Is Nothing) Then
@@ -146,9 +147,17 @@ Partial Friend Class frmEnterpriseWithShares
                     End If
                 End If
 
-                ReportHelpers.CloseRecordset(rsObject, True)
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    ReportHelpers.CloseRecordset(rsObject, True)
+                Else
+                    ReportHelpers.CloseRecordsetEx(rsObject)
+                End If
             End If
-            ReportHelpers.CloseConnection(cnObject)
+            If ADConnectionManager.BackEndDatabase = 0 Then
+                ReportHelpers.CloseConnection(cnObject)
+            Else
+                ReportHelpers.CloseDBConnectionEx(cnObject)
+            End If
         End If
         LockWindowUpdate(0)
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
