@@ -480,6 +480,31 @@ Public Class AuditorJobsTests
         Assert.Equal(New String() {"Select at least one compare ACLs option", "Specify two different shared folders", "Unable to access """ & LocalShare & """"}, mMessages.ToArray())
     End Sub
 
+    ''' <summary>
+    ''' The export comparison's baseline folder, typed with a trailing backslash, is checked and
+    ''' handed to the report without it.
+    ''' </summary>
+    <Fact>
+    Public Sub CompareExport_HandsOnTheBaselineFolderWithoutItsTrailingBackslash()
+        Dim strFolder As String = MakeFolders("hr")(0)
+        Dim strExport As String = Path.Combine(Path.GetDirectoryName(mDataFolder), "exported.csv")
+        File.WriteAllLines(strExport, {"NTFS Security Auditor", "", "Report,List of permissions for folders"})
+        ' The wizard as the Compare task shows it; its report is left out.
+        Dim objInfo As New CompareReportInputs
+        Dim frmWizard As New frmCompareWizard With {.CRSelectionInfo = objInfo}
+        RunAndDrive(MainWindow(), Sub() frmWizard.ShowDialog(),
+                    Sub(frmDriven)
+                        CType(Field(frmDriven, "CompareExportRadio"), RadioButton).Checked = True
+                        Call_(frmDriven, "cmdCancel_Click", Nothing, EventArgs.Empty)
+                        CType(Field(frmDriven, "txtFolderPath"), TextBox).Text = strFolder & "\"
+                        CType(Field(frmDriven, "ExportFileTextBox"), TextBox).Text = strExport
+                        Call_(frmDriven, "cmdCancel_Click", Nothing, EventArgs.Empty)
+                    End Sub)
+        Assert.False(objInfo.IsDialogCancelled)
+        Assert.Equal(strFolder, objInfo.BaseShareName)
+        Assert.Equal(strFolder, CStr(objInfo.SharedFolderList(0)))
+    End Sub
+
     <Fact>
     Public Sub SecurityViewer_AsksForAServerAndStopsAtBindingToIt()
         Dim frmMain As Form = RunTask("SecurityViewer", Sub(frmAny)
