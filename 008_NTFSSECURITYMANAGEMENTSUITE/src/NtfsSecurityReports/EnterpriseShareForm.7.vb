@@ -198,18 +198,34 @@ l1:
                     Else
                         CloseRecordsetEx(rstNew)
                     End If
+                    bRstOpend = False
                 End If
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(conNew)
                 Else
                     CloseDBConnectionEx(conNew)
                 End If
+                bConOpend = False
                 ' Runs only after a connection opened. It records the network as the report's host
                 ' source, even when the tree held no nodes and no host rows were written.
                 SavePermissionReportHostInputOption(strReportName, NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork, vbNullString, vbNullString, 0, gobjReportInfo.IsSearchReport, gobjReportInfo.TempReportName)
             End If
         Catch ex As Exception
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmEnterpriseWithShare", "AddServerForPermissreportindb_interactive")
+            If bRstOpend Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    CloseRecordset(rstNew, True)
+                Else
+                    CloseRecordsetEx(rstNew)
+                End If
+            End If
+            If bConOpend Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    CloseConnection(conNew)
+                Else
+                    CloseDBConnectionEx(conNew)
+                End If
+            End If
         End Try
     End Sub
 
