@@ -455,7 +455,7 @@ Err_Handler:
     ''' -----------------------------------------------------------------------------
     Public Sub GetSearchPermReportLevelOptions(ByVal strDBFullPath As String, ByVal strReportID As String, ByRef blnHideIdenticalPermissions As Boolean, ByRef blnIncludeFiles As Boolean, ByRef blnExactpermissions As Boolean, ByRef CustomFields As String, Optional ByRef Exact As Boolean = False, Optional ByRef NotExact As Boolean = False)
         ' Errors jump to Err_Handler, and the normal path also falls through to it. Cleanup runs
-        ' either way, and errors here are not logged.
+        ' either way; an error is logged and then passed on to the caller.
         On Error GoTo Err_Handler
 
         Dim objConnection = Nothing
@@ -507,6 +507,9 @@ Err_Handler:
         End If
 
 Err_Handler:
+        Dim intErrNumber As Integer = Err.Number
+        Dim strErrDescription As String = Err.Description
+        If intErrNumber <> 0 Then WriteToLog(intErrNumber, strErrDescription, MODULE_NAME, "GetSearchPermReportLevelOptions")
         If Not objRecordset Is Nothing Then
             ' State is nonzero only while the object is open, so an object the helper already
             ' closed is not closed a second time.
@@ -521,6 +524,7 @@ Err_Handler:
         End If
         objConnection = Nothing
         objRecordset = Nothing
+        If intErrNumber <> 0 Then Err.Raise(intErrNumber, MODULE_NAME, strErrDescription)
         Exit Sub
 
     End Sub
