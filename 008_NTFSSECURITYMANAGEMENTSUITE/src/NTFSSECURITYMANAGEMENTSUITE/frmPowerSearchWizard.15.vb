@@ -57,6 +57,7 @@ Partial Public Class frmPowerSearchWizard
             End If
         End If
 LEH:
+        If Err.Number <> 0 Then NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmPowerSearchWizard", "GetSearchPermReportLevelOptions")
         ' Jet objects are closed only when State is nonzero, so objects already closed on the
         ' normal path are not closed again.
         If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
