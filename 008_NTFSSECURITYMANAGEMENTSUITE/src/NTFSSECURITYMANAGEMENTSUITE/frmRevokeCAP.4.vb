@@ -381,14 +381,15 @@ Err_Handler:
             ReportHelpers.MakeBold(vbNewLine, DescriptionTextBox)
             ReportHelpers.MakeBold("Shared folder(s)/file(s):" & vbNewLine, DescriptionTextBox)
 
-            ' Numbering uses the grid index, so placeholder rows still take a number: the first
-            ' share prints as "0. " followed by its path. With a single row, only row 0 is checked
-            ' and it is printed without a number.
+            ' Numbering counts the listed folders apart from the row index, since a new wizard's
+            ' grid starts with the add-folder row and a loaded search's grid does not. With a
+            ' single row, only row 0 is checked and it is printed without a number.
             If PermissionGrid.Rows.Count > 1 Then
                 For RowIndex = 0 To PermissionGrid.Rows.Count - 1
                     If Not PermissionGrid.Rows(RowIndex).Cells(0).Value = "Click here to add shared folder" Then
                         FolderName = PermissionGrid.Rows(RowIndex).Cells(0).Value
-                        ReportHelpers.MakeNormal(RowIndex & "." & Space(1) & FolderName & vbNewLine, DescriptionTextBox)
+                        i += 1
+                        ReportHelpers.MakeNormal(i & "." & Space(1) & FolderName & vbNewLine, DescriptionTextBox)
                     End If
                 Next
             ElseIf Not PermissionGrid.Rows(RowIndex).Cells(0).Value = "Click here to add shared folder" Then
