@@ -55,6 +55,7 @@ Public Class frmFolderSearchOption
             MsgBox("Add at least one search pattern", MsgBoxStyle.Information, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap)
             Exit Sub
         Else
+            mAccepted = True
             Me.Close()
         End If
     End Sub
@@ -169,11 +170,16 @@ Public Class frmFolderSearchOption
         Me.AddEndButton.Enabled = IIf(Len(Trim(Me.EndTextBox.Text)), True, False)
     End Sub
 
+    Private mAccepted As Boolean = False
     ''' <summary>
-    ''' This runs on every close, whether by OK, Cancel or the title bar, and copies rows in display
-    ''' order.
+    ''' This runs on every close, but acts only after OK; Cancel and the title bar keep the lists as
+    ''' Load took them. It copies rows in display order.
     ''' </summary>
     Private Sub frmFolderSearchOption_FormClosing(ByVal e As Object, ByVal m As FormClosingEventArgs) Handles Me.FormClosing
+        If Not mAccepted Then
+            Return
+        End If
+        mAccepted = False
         If Me.StartListView.Items.Count <> 0 Then
             For intIndex = 0 To Me.StartListView.Items.Count - 1
                 SearchStartStringList.Add(Me.StartListView.Items(intIndex).Text)
@@ -187,6 +193,21 @@ Public Class frmFolderSearchOption
         End If
         SearchStartStringList = SearchStartStringList
         SearchEndStringList = SearchEndStringList
+    End Sub
+
+    ''' <summary>
+    ''' The caller fills the list views before showing the dialog; the lists start as those
+    ''' patterns, so Cancel hands them back unchanged.
+    ''' </summary>
+    Private Sub frmFolderSearchOption_Load(ByVal e As Object, ByVal m As EventArgs) Handles Me.Load
+        SearchStartStringList = New List(Of String)
+        SearchEndStringList = New List(Of String)
+        For intIndex = 0 To Me.StartListView.Items.Count - 1
+            SearchStartStringList.Add(Me.StartListView.Items(intIndex).Text)
+        Next
+        For intIndex = 0 To Me.EndListView.Items.Count - 1
+            SearchEndStringList.Add(Me.EndListView.Items(intIndex).Text)
+        Next
     End Sub
 End Class
 End Namespace
