@@ -228,6 +228,7 @@ Partial Public Class frmManagerPowerSearchWizard
     Private Sub OnPathBoxKeyDown(ByVal sender As Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles txtFolderPath.KeyDown
         If eventArgs.KeyValue = System.Windows.Forms.Keys.Enter Then
             AddFolderClick(cmdAddFolder, New System.EventArgs())
+            eventArgs.SuppressKeyPress = True
         End If
     End Sub
 
