@@ -746,6 +746,7 @@ Partial Public Class frmPowerSearchWizard
         ' Enter in the folder path box acts like clicking Add.
         If e.KeyValue = 13 Then
             AddFolderButton_Click(cmdAddFolder, New EventArgs())
+            e.SuppressKeyPress = True
         End If
     End Sub
 
