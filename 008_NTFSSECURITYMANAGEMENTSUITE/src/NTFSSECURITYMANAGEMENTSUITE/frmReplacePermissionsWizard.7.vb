@@ -195,8 +195,12 @@ Partial Public Class frmReplacePermissionsWizard
 
 
     Private Sub OnFolderPathKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtFolderPath.KeyDown
-        ' Enter also raises KeyPress with character 13, which calls the same add routine.
-        If e.KeyValue = 13 Then AddFolderFromPath(cmdAddFolder, New System.EventArgs())
+        ' Enter would also raise KeyPress with character 13, which calls the same add routine, so
+        ' that key press is suppressed.
+        If e.KeyValue = 13 Then
+            AddFolderFromPath(cmdAddFolder, New System.EventArgs())
+            e.SuppressKeyPress = True
+        End If
     End Sub
 
 
