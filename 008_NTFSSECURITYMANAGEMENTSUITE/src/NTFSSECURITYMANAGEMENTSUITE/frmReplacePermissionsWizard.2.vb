@@ -368,9 +368,9 @@ Partial Public Class frmReplacePermissionsWizard
                     On Error Resume Next
                     If _currentStep = 1 Then
                         Dim arrSelection As Object = New Object
-                        ' ConfigureFolderGrid always adds the "Click here" link row, so this count
-                        ' is zero only after that row has been removed.
-                        If PermissionsGrid.Rows.Count = 0 Then
+                        ' ConfigureFolderGrid always adds the "Click here" link row, so a grid
+                        ' holding only that row counts as empty.
+                        If PermissionsGrid.Rows.Count <= 1 Then
                             ReportHelpers.IsInputAlreadyGiven = True
                         End If
                     End If
