@@ -407,12 +407,15 @@ Partial Public Class frmManagerPowerSearchWizard
                 ' scan profile tree.
                 CollectSelectedUsers(IIf(objAccLoadDlg.FileServerTabs.SelectedIndex = 0, objAccLoadDlg.tvwUserListServers, objAccLoadDlg.ScanProfilesTree), False, False)
             End If
+            objAccLoadDlg.Dispose()
             objAccLoadDlg = Nothing
             ' Runs whether or not the dialog was confirmed, so the Cancel state follows the
             ' current rows.
             EnableCancelIfRows()
         Catch ex As Exception
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "cmdBrowse_Click_Click")
+        Finally
+            If objAccLoadDlg IsNot Nothing Then objAccLoadDlg.Dispose()
         End Try
     End Sub
 
