@@ -345,6 +345,25 @@ Public Class ManagerTests
     End Sub
 
     <Fact>
+    Public Sub SearchPattern_CancelKeepsTheAccountSelectionsPatternsAndOkTakesTheNewOne()
+        Using frmSelection As Form = ShellForm("frmAccountSelectionforReplace")
+            CObj(frmSelection).SearchStartStringlist = New List(Of String) From {"old"}
+            CObj(frmSelection).SearchEndStringlist = New List(Of String)
+            ' "tmp" is added as a start pattern in the dialog, then Cancel or OK pressed.
+            Dim editPatterns = Sub(strButton As String) DriveDialog(Sub(frmPatterns)
+                                                                        CType(ManagerJobsTests.Field(frmPatterns, "StartTextBox"), TextBox).Text = "tmp"
+                                                                        ManagerJobsTests.Click(frmPatterns, "AddStartButton")
+                                                                        ManagerJobsTests.Click(frmPatterns, strButton)
+                                                                    End Sub,
+                                                                    Sub() frmSelection.GetType().GetMethod("btnSearchPattern_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frmSelection, {Nothing, EventArgs.Empty}))
+            editPatterns("cmdCancel")
+            Assert.Equal(New String() {"old"}, CType(CObj(frmSelection).SearchStartStringlist, List(Of String)).ToArray())
+            editPatterns("cmdOK")
+            Assert.Equal(New String() {"old", "tmp"}, CType(CObj(frmSelection).SearchStartStringlist, List(Of String)).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ReplaceFolderLevels_OkGivesTheChosenLevelsSuffix()
         Using frmWizard As Form = ShellForm("frmReplacePermissionsWizard")
             ' The only-on level is set to 3, then the up-to spinner changed, then only-on chosen.
