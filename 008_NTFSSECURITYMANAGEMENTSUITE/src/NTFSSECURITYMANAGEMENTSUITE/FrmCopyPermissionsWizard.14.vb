@@ -409,7 +409,7 @@ Filterowners4:
         If strKeyPress = Keys.Enter Then
             AddTargetPath(AddButton, New System.EventArgs)
         End If
-        e.KeyChar = Chr(strKeyPress)
+        e.KeyChar = ChrW(AscW(e.KeyChar))
 
         ' A zero character is marked handled so that it is not inserted into the text box.
         If strKeyPress = 0 Then
@@ -437,7 +437,7 @@ Filterowners4:
         If strKeyPress = Keys.Enter Then
             AddSourcePath(BrowseButton, New System.EventArgs)
         End If
-        e.KeyChar = Chr(strKeyPress)
+        e.KeyChar = ChrW(AscW(e.KeyChar))
         If strKeyPress = 0 Then
             e.Handled = True
         End If
