@@ -539,7 +539,7 @@ Partial Public Class frmBRWizardForPermission
             AddFolder(cmdAddFolder, New System.EventArgs())
         End If
 
-        e.KeyChar = Chr(KeyAscii)
+        e.KeyChar = ChrW(AscW(e.KeyChar))
         If KeyAscii = 0 Then
             e.Handled = True
         End If
