@@ -537,7 +537,7 @@ Partial Public Class frmDACWizardForPermission
             AddFolder(Me.cmdAddFolder, New System.EventArgs())
         End If
 
-        eventArgs.KeyChar = Chr(KeyAscii)
+        eventArgs.KeyChar = ChrW(AscW(eventArgs.KeyChar))
         If KeyAscii = 0 Then
             eventArgs.Handled = True
         End If
