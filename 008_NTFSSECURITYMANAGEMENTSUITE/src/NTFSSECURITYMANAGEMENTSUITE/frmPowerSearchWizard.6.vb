@@ -58,7 +58,7 @@ Partial Public Class frmPowerSearchWizard
         If KeyAscii = 13 Then
             AddFolderButton_Click(cmdAddFolder, New System.EventArgs())
         End If
-        eventArgs.KeyChar = Chr(KeyAscii)
+        eventArgs.KeyChar = ChrW(AscW(eventArgs.KeyChar))
         If KeyAscii = 0 Then
             eventArgs.Handled = True
         End If
