@@ -215,7 +215,7 @@ Partial Public Class frmReplacePermissionsWizard
         If KeyAscii = 13 Then
             AddFolderFromPath(cmdAddFolder, New System.EventArgs())
         End If
-        e.KeyChar = Chr(KeyAscii)
+        e.KeyChar = ChrW(AscW(e.KeyChar))
         If KeyAscii = 0 Then e.Handled = True
     End Sub
 
