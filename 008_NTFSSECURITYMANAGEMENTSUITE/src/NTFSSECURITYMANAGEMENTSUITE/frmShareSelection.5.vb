@@ -468,6 +468,7 @@ Partial Public Class frmShareSelection
             ' Files are added after folders, including when the folder has no subfolders.
             AddFileNodes(_currentPath, _currentNode)
         Catch ex As Exception
+            Me.tvwSharedFolder.EndUpdate()
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetFolders")
         End Try
     End Sub
