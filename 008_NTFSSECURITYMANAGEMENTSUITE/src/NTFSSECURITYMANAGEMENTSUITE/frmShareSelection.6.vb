@@ -188,8 +188,8 @@ Partial Public Class frmShareSelection
             mobjProcessingDialog.ShowProgressBar(True)
             mobjProcessingDialog.SetReportDescription("Enumerating """ & GetPathNameFromUNCPath(_currentPath) & """subfolders and files. Please wait...")
             GetFolders()
+            mobjProcessingDialog.CloseDialog()
         End If
-        mobjProcessingDialog.CloseDialog()
     End Sub
 
     Public Function GetPathNameFromUNCPath(ByVal ShareFolderUNCPath As String) As String
