@@ -173,7 +173,10 @@ Public Class frmUserAccRptCriteria
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, mstrFormName, "cmdBrowse_Click")
         Finally
-            If Not objfrmUserAccPicker Is Nothing Then objfrmUserAccPicker = Nothing
+            If Not objfrmUserAccPicker Is Nothing Then
+                objfrmUserAccPicker.Dispose()
+                objfrmUserAccPicker = Nothing
+            End If
         End Try
 
     End Sub
@@ -196,6 +199,7 @@ Public Class frmUserAccRptCriteria
             ' means more than one row.
             If SelectedAccountsGrid.Rows.Count > 1 Then
                 lstUsersList = (From row As DataGridViewRow In SelectedAccountsGrid.Rows _
+                               Where row.Index > 0 _
                                Select strAccount = row.Cells(0).Value.ToString).ToList()
             Else
                 MessageBox.Show("Select atleast one user account to proceed.", "NTFS Change Auditor", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -423,8 +427,9 @@ Public Class frmUserAccRptCriteria
                         objStatusUpdater.StartProcess(Nothing, "CollectSelectedUsers", Nothing)
                     End If
                 End If
-                ' Only the local reference is cleared. The trees it handed over stay in
-                ' trvShareFolder for the status process.
+                ' The dialog is released unless it handed a tree over. The trees it handed over
+                ' stay in trvShareFolder for the status process.
+                If trvShareFolder Is Nothing OrElse trvShareFolder.FindForm() IsNot objfrmOpenstap Then objfrmOpenstap.Dispose()
                 objfrmOpenstap = Nothing
             End If
         Catch ex As Exception
