@@ -415,9 +415,28 @@ ExitModule:
         Finally
             Enumerator = Nothing
             arrServer = Nothing
+            CloseAdoObject(rsSQLConnct)
+            CloseAdoObject(rsStatus)
+            CloseAdoObject(rsErrorInfo)
+            CloseAdoObject(objConn)
 
         End Try
     End Function
+
+    ''' <summary>
+    ''' Closes a late-bound ADO connection or recordset if it is open, then releases it.
+    ''' </summary>
+    Private Sub CloseAdoObject(ByRef adoObject As Object)
+        Try
+            If adoObject IsNot Nothing AndAlso adoObject.State <> 0 Then
+                adoObject.Close()
+            End If
+        Catch ex As Exception
+            Call mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "CloseAdoObject")
+        Finally
+            adoObject = Nothing
+        End Try
+    End Sub
 
     ''' <summary>
     ''' True when any node at any depth shows "checked1" and has a listed tag or a tag starting with
