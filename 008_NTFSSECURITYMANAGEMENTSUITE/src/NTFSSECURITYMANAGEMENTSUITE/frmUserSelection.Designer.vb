@@ -428,7 +428,7 @@ Partial Class frmUserSelection
         'AccountNameTextBox
         '
         Me.AccountNameTextBox.AutoCompleteMode = System.Windows.Forms.AutoCompleteMode.Suggest
-        Me.AccountNameTextBox.AutoCompleteSource = System.Windows.Forms.AutoCompleteSource.FileSystem
+        Me.AccountNameTextBox.AutoCompleteSource = System.Windows.Forms.AutoCompleteSource.None
         Me.AccountNameTextBox.Location = New System.Drawing.Point(139, 52)
         Me.AccountNameTextBox.Name = "txtSpecifyAccountName"
         Me.AccountNameTextBox.Size = New System.Drawing.Size(374, 20)
