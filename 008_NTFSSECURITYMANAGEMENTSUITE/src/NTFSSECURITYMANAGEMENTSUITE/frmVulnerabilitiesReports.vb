@@ -302,7 +302,7 @@ Public Class frmVulnerabilitiesReports
             End If
 
             ' Success or Failed depends only on the row count, so an empty result shows Failed. An
-            ' exception skips this block and leaves both labels as they were.
+            ' exception skips this block, and the Catch below shows Failed instead.
             If (Grd1.RowCount >= 1) Then
                 Grd1.Visible = True
                 FraDescription.Visible = False
@@ -322,6 +322,9 @@ Public Class frmVulnerabilitiesReports
 
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, ex.Message, MODULE_NAME, "CollectReport")
+            ControlFocus(False)
+            ExportMenuVisibile(False)
+            lblStatus.Text = "Status: Failed"
         End Try
 
     End Sub
