@@ -210,7 +210,7 @@ Partial Class AboutForm
         '
         Me.txtProgramFolder.BackColor = System.Drawing.SystemColors.Control
         Me.txtProgramFolder.BorderStyle = System.Windows.Forms.BorderStyle.None
-        Me.txtProgramFolder.Location = New System.Drawing.Point(0, 0)
+        Me.txtProgramFolder.Location = New System.Drawing.Point(117, 47)
         Me.txtProgramFolder.Multiline = True
         Me.txtProgramFolder.Name = "txtProgramFolder"
         Me.txtProgramFolder.ReadOnly = True
@@ -235,7 +235,7 @@ Partial Class AboutForm
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.BackColor = System.Drawing.SystemColors.Control
-        Me.ClientSize = New System.Drawing.Size(286, 209)
+        Me.ClientSize = New System.Drawing.Size(439, 295)
         Me.Controls.Add(Me.txtApplicationFolder)
         Me.Controls.Add(Me.txtProgramFolder)
         Me.Controls.Add(Me.ApplicationFolderLabel)
