@@ -236,14 +236,14 @@ Friend Class AdvancedFilterForm
 
     Private Sub txtFilterName_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles txtFilterName.KeyPress
 
-        Dim KeyAscii As Short = CShort(Asc(eventArgs.KeyChar))
+        Dim KeyAscii As Integer = AscW(eventArgs.KeyChar)
         ' Character code 124 is the pipe "|". It is swallowed so it can never appear in a filter
         ' name.
         If KeyAscii = 124 Then
             KeyAscii = 0
         End If
 
-        eventArgs.KeyChar = Chr(CInt(KeyAscii))
+        eventArgs.KeyChar = ChrW(KeyAscii)
         If KeyAscii = 0 Then
             eventArgs.Handled = True
         End If
