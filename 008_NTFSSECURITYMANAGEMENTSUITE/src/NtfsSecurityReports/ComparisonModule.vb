@@ -452,6 +452,7 @@ Module ComparisonModule
             blnRetValue = False
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-modComparison", "WriteToCsv")
         Finally
+            If swReportFile IsNot Nothing Then swReportFile.Close()
             dtTable = Nothing
         End Try
         Return blnRetValue
@@ -483,6 +484,9 @@ Module ComparisonModule
         Dim key As String = Nothing
 
         Try
+            ' Starts True, so the result is False only when an exception occurs or a
+            ' DoSubstitution call fails.
+            retValue = True
             'Get all the primary keys
             If File.Exists(_outputFilePath) AndAlso (_lstPrimaryKeys IsNot Nothing AndAlso _lstPrimaryKeys.Count > 0) Then
                 ' Only keys with at least one null value in the output file are substituted, and
@@ -492,15 +496,12 @@ Module ComparisonModule
                         For index = 0 To lstPrimarykeys.Count - 1
                             key = lstPrimarykeys(index)
                             If key IsNot Nothing Then
-                                retValue = DoSubstitution(key)
+                                If Not DoSubstitution(key) Then retValue = False
                             End If
                         Next
                     End If
                 End If
             End If
-            ' Set unconditionally, so the result reports only that no exception occurred, not what
-            ' DoSubstitution returned.
-            retValue = True
         Catch ex As Exception
             retValue = False
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-modComparison", "ProcessComparedFileForNullVlaueSubstitution")
@@ -975,9 +976,10 @@ Module ComparisonModule
                 For index = 0 To _lstPrimaryKeys.Count - 1
                     key = _lstPrimaryKeys(index)
                     If key IsNot Nothing Then
-                        ' retValue is reassigned for each key, so the outcome reflects only the
-                        ' last non-Nothing key.
+                        ' The loop stops at the first missing key, so True means every
+                        ' non-Nothing key is present.
                         retValue = dsCompared.Tables(0).Columns.Contains(key)
+                        If Not retValue Then Exit For
                     End If
                 Next
             End If
@@ -1432,12 +1434,12 @@ Module ComparisonModule
         Dim retValue As Boolean
         ' PrimaryKeys.Clear below empties the list kept from the previous call, which is that
         ' caller's own instance because the setter stores the reference. Passing the same list
-        ' again therefore leaves no keys.
+        ' again skips the clear and keeps its keys.
         Try
             'clears contents in dataset
             ComparedDataset.Clear()
             'clear primary keys
-            PrimaryKeys.Clear()
+            If PrimaryKeys IsNot lstPrimaryKeys Then PrimaryKeys.Clear()
             'add primary keys to list
             PrimaryKeys = lstPrimaryKeys
             'initiailize the variables
