@@ -91,10 +91,10 @@ Friend Class CustomViewForm
             If ChkRs = True Then
                 ' Any saved choice for this resource, tab, domain and host is removed before the
                 ' new one is added.
-                If Not adrsCustomView.EOF Then
+                While Not adrsCustomView.EOF
                     adrsCustomView.Delete()
                     adrsCustomView.requery()
-                End If
+                End While
                 If Len(cntFields) > 0 Then
                     ' Drops the trailing ", ", e.g. "[Path], [Owner], " becomes "[Path], [Owner]".
                     cntFields = Strings.Left(cntFields, Len(cntFields) - 2)
@@ -128,9 +128,9 @@ Friend Class CustomViewForm
         Me.Close()
         If Not My.Forms.MainForm.ActiveMdiChild Is Nothing Then
             SetDomain_Host(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise, GObj_DataHandler.GStr_Resource)
+            My.Forms.MainForm.ActiveMdiChild.Refresh()
+            NodeClicked(My.Forms.MainForm.ActiveMdiChild, False, "", "", False)
         End If
-        My.Forms.MainForm.ActiveMdiChild.Refresh()
-        NodeClicked(My.Forms.MainForm.ActiveMdiChild, False, "", "", False)
 
 ' Reached on both the normal and the error path, so the recordset and connection are released
 ' either way.
