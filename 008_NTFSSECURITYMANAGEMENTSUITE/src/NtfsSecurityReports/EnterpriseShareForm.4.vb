@@ -177,6 +177,8 @@ ErrorHandler:
             browserService.Refresh()
         Catch ex As InvalidOperationException
             mGlob.WriteToLog(Err.Number, " Computer Browser Service is not Running ", "NTFSSecurityManagementSuite-Main-frmEnterpriseWithShare", "frmEnterpriseWithShares_Load")
+        Finally
+            browserService.Dispose()
         End Try
 
     End Sub
