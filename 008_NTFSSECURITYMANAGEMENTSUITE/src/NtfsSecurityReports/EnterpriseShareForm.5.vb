@@ -61,7 +61,7 @@ Partial Friend Class frmEnterpriseWithShares
 
             Dim ObjSubSubNode1 As TreeNode
 
-            If tvwNode.Tag = "server" And tvwNode.FirstNode.Tag = "#SHARE#" Then
+            If tvwNode.Tag = "server" AndAlso tvwNode.FirstNode IsNot Nothing AndAlso tvwNode.FirstNode.Tag = "#SHARE#" Then
 
                 If tvwNode.Nodes.ContainsKey("#SHARE#") Then
                     tvwNode.Nodes.Item("#SHARE#").Remove()
@@ -74,7 +74,7 @@ Partial Friend Class frmEnterpriseWithShares
                 ' A server three levels below the "Domains" node lists its shares even when share
                 ' enumeration is turned off. The path is the grandparent's text, a backslash, then
                 ' the server text.
-                If Not blnNotEnumerateShare Or tvwNode.Parent.Parent.Parent.Text = "Domains" Then
+                If Not blnNotEnumerateShare OrElse (tvwNode.Parent IsNot Nothing AndAlso tvwNode.Parent.Parent IsNot Nothing AndAlso tvwNode.Parent.Parent.Parent IsNot Nothing AndAlso tvwNode.Parent.Parent.Parent.Text = "Domains") Then
                     MainForm.msg.Text = "Searching shares inWorkstations '" & tvwNode.Text & "' ..."
                     ProcessManualUserServerInput(tvwNode.Parent.Parent.Text & "\" & tvwNode.Text, True, tvwNode, False)
                     ' DoEvents handles pending messages, so queued clicks can re-enter this
@@ -100,7 +100,7 @@ Partial Friend Class frmEnterpriseWithShares
                 End If
             End If
 
-            If tvwNode.Tag = "scanserver" And tvwNode.FirstNode.Tag = "#USER_NAME#" Then
+            If tvwNode.Tag = "scanserver" AndAlso tvwNode.FirstNode IsNot Nothing AndAlso tvwNode.FirstNode.Tag = "#USER_NAME#" Then
 
                 If tvwNode.Nodes.ContainsKey("#SHARE#") Then
                     tvwNode.Nodes.Item("#SHARE#").Remove()
