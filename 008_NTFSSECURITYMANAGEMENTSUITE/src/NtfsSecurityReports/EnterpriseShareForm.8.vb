@@ -440,12 +440,12 @@ Err_Routine:
                 strTableRes = String.Empty
             End If
             For Each strserver As String In Computers
-                ' "CORP\PC1" gives "PC1". Without a backslash the first character is dropped, e.g.
-                ' "xPC1" gives "PC1". Src is then matched as "\\PC1".
+                ' "CORP\PC1" gives "PC1". Without a backslash the name is kept whole, e.g.
+                ' "PC1" stays "PC1". Src is then matched as "\\PC1".
                 If InStr(strserver, "\") <> 0 Then
                     strHostName = Mid(strserver, (InStr(strserver, "\") + 1))
                 Else
-                    strHostName = Mid(strserver, 2)
+                    strHostName = strserver
                 End If
 
                 pstrSQL = "Select * from [" & ADConnectionManager.GetSQLTablesName() & strTableRes & "tblStatus]where [Src] = " & Quotes("\\" + strHostName) & "  And [ReportName] = " & Quotes(strTab)
