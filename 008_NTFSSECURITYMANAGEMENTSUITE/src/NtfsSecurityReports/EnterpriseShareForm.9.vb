@@ -163,6 +163,13 @@ Partial Friend Class frmEnterpriseWithShares
             Err.Number, Err.Description,
             "NTFSSecurityManagementSuite-Main-frmEnterpriseWithShare",
             "LoadSharesToTreeView")
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                ReportHelpers.CloseRecordset(objRecordset, True)
+                ReportHelpers.CloseConnection(objConnection)
+            Else
+                ReportHelpers.CloseRecordsetEx(objRecordset)
+                ReportHelpers.CloseDBConnectionEx(objConnection)
+            End If
 
         End Try
 
@@ -280,7 +287,8 @@ Partial Friend Class frmEnterpriseWithShares
                 End If
             Else
                 ' This branch runs only when loading the saved profiles fails. It adds a root
-                ' holding a single clickable "Share" prompt node.
+                ' holding a single clickable "Share" prompt node, in place of a root already there.
+                If e.Nodes.ContainsKey("SCAN SHARE") Then e.Nodes.RemoveByKey("SCAN SHARE")
                 proNewProfileNode = e.Nodes.Add("SCAN SHARE", "Scan Profiles (Shares)")
                 proNewProfileNode.ImageKey = "dots"
                 proNewProfileNode.SelectedImageKey = "dots"
@@ -449,7 +457,7 @@ Partial Friend Class frmEnterpriseWithShares
             ' The check state is inverted before the synthetic click and restored after it. The
             ' net state is unchanged, but the click handler sees the toggled value.
             ReportTreeView.SelectedNode.Checked = IIf(ReportTreeView.SelectedNode.Checked = True, False, True)
-            OnEnterpriseNodeMouseClick(tvwEnterprise, New TreeNodeMouseClickEventArgs(tvwEnterprise.SelectedNode, MouseButtons.None, 0, 0, 0))
+            OnEnterpriseNodeMouseClick(ReportTreeView, New TreeNodeMouseClickEventArgs(ReportTreeView.SelectedNode, MouseButtons.None, 0, 0, 0))
             ReportTreeView.SelectedNode.Checked = IIf(ReportTreeView.SelectedNode.Checked = True, False, True)
         End If
 
