@@ -86,7 +86,7 @@ L1:
     ''' </summary>
     Private Function ValidateScanProfileTargets(ByRef reportsTree As Object, ByRef checkTargets As Boolean) As Boolean
         Dim isValid As Boolean = True
-        If checkTargets = False Then Exit Function
+        If checkTargets = False Then Return isValid
 
         For nodeIndex As Short = 0 To reportsTree.Nodes.Count - 1
             Dim reportNode As Object = reportsTree.Nodes(nodeIndex)
@@ -107,7 +107,7 @@ L1:
     Private Sub UpdateScanOptionButtons()
         If optScanOption0.Checked Then
             cmdOK.Enabled = True
-        ElseIf optScanOption1.Checked AndAlso cboScanProfiles.Items.Count > 0 Then
+        ElseIf optScanOption1.Checked AndAlso cboScanProfiles.Items.Count > 0 AndAlso cboScanProfiles.SelectedIndex >= 0 Then
             If VB6.GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) = -1 Then
                 cmdOK.Enabled = False
                 cmdEditProfile.Enabled = False
