@@ -236,6 +236,7 @@ Friend Class EventsReportForm
                 Me.EventInfoText.Text = "No data available"
             End If
             If Not objSqlConnection Is Nothing Then CloseSQLConnection(objSqlConnection, False)
+            If Not objOleDBConnection Is Nothing Then objOleDBConnection.Close()
         End Try
     End Sub
 
@@ -410,7 +411,7 @@ Friend Class EventsReportForm
                     If blnValueDateTime = True Then
                         If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             Dim dblDateTime As DateTime = CDate(txtValue.Text.Trim())
-                            .QuickFilterCondition = "#" & dblDateTime.ToString("yyyy-MM-dd hh:mm:ss tt") & "#"
+                            .QuickFilterCondition = "#" & dblDateTime.ToString("yyyy-MM-dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#"
                         Else
                             .QuickFilterCondition = txtValue.Text.Trim()
                         End If
@@ -901,6 +902,7 @@ Friend Class EventsReportForm
             mGlob.WriteToLog(0, ex.Message, MODULE_NAME, "cmdApplyAdvFilter_Click")
         Finally
             If Not objSqlConnection Is Nothing Then CloseSQLConnection(objSqlConnection, False)
+            If Not objOleDBConnection Is Nothing Then objOleDBConnection.Close()
             If Me.grdReportData.Rows.Count = 0 Then
                 Me.EventInfoText.Text = ""
                 Me.EventInfoText.Text = "No data available"
@@ -1051,20 +1053,20 @@ Friend Class EventsReportForm
                 If OpenOLEDBConnection(objOleDBConnection, CurrentDatabase) Then
                     If ReportID = AuditReportType.SharesAccess Or ReportID = AuditReportType.SharesAdded Or ReportID = AuditReportType.SharesDeleted Or ReportID = AuditReportType.SharesModified Or ReportID = AuditReportType.ShareAllChanges Then
                         strTableName = "NTFS_Share_Events_Dumps"
-                        strSQL = ("SELECT * FROM [" & strTableName & "] WHERE  [Domain Name]=? AND [Host Name]=? AND [Event ID]=? AND [Share Name] = ? AND [Local Path] = ? AND [Change made on] =#" & dtChangemade.ToString("yyyy-MM-dd hh:mm:ss tt") & "#")
+                        strSQL = ("SELECT * FROM [" & strTableName & "] WHERE  [Domain Name]=? AND [Host Name]=? AND [Event ID]=? AND [Share Name] = ? AND [Local Path] = ? AND [Change made on] =#" & dtChangemade.ToString("yyyy-MM-dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#")
 
 
                     ElseIf ReportID = AuditReportType.PermissionChange Then
                         strTableName = "NTFS_Change_Events_Dumps"
-                        strSQL = ("SELECT * FROM [" & strTableName & "] WHERE  [Domain Name]=? AND [Host Name]=? AND [Event ID]=? AND [Object Name] = ? AND [Local Path] = ? AND [Property Name] <> 'Owner' AND [Change made on] =#" & dtChangemade.ToString("yyyy-MM-dd hh:mm:ss tt") & "#")
+                        strSQL = ("SELECT * FROM [" & strTableName & "] WHERE  [Domain Name]=? AND [Host Name]=? AND [Event ID]=? AND [Object Name] = ? AND [Local Path] = ? AND [Property Name] <> 'Owner' AND [Change made on] =#" & dtChangemade.ToString("yyyy-MM-dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#")
 
                     ElseIf ReportID = AuditReportType.FileSystemActivity Then
                         strTableName = "NTFS_File_Events_Dumps"
-                        strSQL = ("SELECT * FROM [" & strTableName & "] WHERE  [Domain Name]=? AND [Host Name]=? AND [Event ID]=? AND [Object Name] = ? AND [Local Path] = ? AND [Change made on] =#" & dtChangemade.ToString("yyyy-MM-dd hh:mm:ss tt") & "#")
+                        strSQL = ("SELECT * FROM [" & strTableName & "] WHERE  [Domain Name]=? AND [Host Name]=? AND [Event ID]=? AND [Object Name] = ? AND [Local Path] = ? AND [Change made on] =#" & dtChangemade.ToString("yyyy-MM-dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#")
 
                     ElseIf ReportID = AuditReportType.OwnerChange Then
                         strTableName = "NTFS_Change_Events_Dumps"
-                        strSQL = ("SELECT * FROM [" & strTableName & "] WHERE  [Domain Name]= ? AND [Host Name]= ? AND [Event ID]= ? AND [Object Name] = ? AND [Local Path] = ? AND [Property Name] = 'Owner' AND [Change made on] = #" & dtChangemade.ToString("yyyy-MM-dd hh:mm:ss tt") & "#")
+                        strSQL = ("SELECT * FROM [" & strTableName & "] WHERE  [Domain Name]= ? AND [Host Name]= ? AND [Event ID]= ? AND [Object Name] = ? AND [Local Path] = ? AND [Property Name] = 'Owner' AND [Change made on] = #" & dtChangemade.ToString("yyyy-MM-dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#")
                     End If
 
                     If Not String.IsNullOrEmpty(strSQL) Then
@@ -1259,6 +1261,8 @@ Friend Class EventsReportForm
             mGlob.WriteToLog(Err.Number, ex.Message, MODULE_NAME, "LoadEventLogsinGUI")
         Finally
             If Not objSqlConnection Is Nothing Then CloseSQLConnection(objSqlConnection, False)
+            If Not objOleDBDatareader Is Nothing Then objOleDBDatareader.Close()
+            If Not objOleDBConnection Is Nothing Then objOleDBConnection.Close()
         End Try
     End Sub
     Public Function GetSourceInfoforReports() As String
