@@ -86,9 +86,9 @@ Friend Class FieldSelectionForm
         If Not String.IsNullOrWhiteSpace(CustomFields) Then
 
             For Each itm As ListViewItem In Me.FieldList.Items
-                ' This is a substring match, so a name that appears inside a longer selected name
-                ' (e.g. "Type" within "[Account Type]") is checked too.
-                If CustomFields.Contains(itm.Text) Then
+                ' The bracketed name is matched, so a name that appears inside a longer selected name
+                ' (e.g. "Type" within "[Account Type]") is not checked.
+                If CustomFields.Contains("[" & itm.Text & "]") Then
                     itm.Checked = True
                 End If
             Next
