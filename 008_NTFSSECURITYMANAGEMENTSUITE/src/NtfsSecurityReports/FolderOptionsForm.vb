@@ -245,6 +245,8 @@ Partial Friend Class frmFolderOptions
             frmApplyFolderOptions.gSharedFolderInfo = gSharedFolderInfo
             frmApplyFolderOptions.ShowDialog()
             frmApplyFolderOptions = Nothing
+        Else
+            lvwApplyToFolders.Items.Clear()
         End If
 
     End Sub
