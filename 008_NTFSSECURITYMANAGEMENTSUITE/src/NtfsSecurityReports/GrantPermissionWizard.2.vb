@@ -288,7 +288,7 @@ Partial Friend Class GrantPermissionWizard
                     bOpen = ReportHelpers.OpenRecordSet(objRecordSet, "Select * from tblGrantHostsListForObjectEnum where 1=2", objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     objConnection.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObject), , 128S)
-                    bOpen = mGlob.OpenRecordsetEx(objConnection, objRecordSet, "Select * from [PermissionManagertblHostsListForObjectEnum] where 1=2")
+                    bOpen = mGlob.OpenRecordsetEx(objConnection, objRecordSet, "Select * from [PermissionManagertblGrantHostsListForObjectEnum] where 1=2")
                 End If
                 If bOpen Then
                     For Each strHostName In strHostsArray
@@ -321,6 +321,13 @@ Partial Friend Class GrantPermissionWizard
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "AddHostsForPermissionsReportsInDBInteractiveScanProfile")
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                ReportHelpers.CloseRecordset(objRecordSet, True)
+                ReportHelpers.CloseConnection(objConnection)
+            Else
+                ReportHelpers.CloseRecordsetEx(objRecordSet)
+                ReportHelpers.CloseDBConnectionEx(objConnection)
+            End If
         End Try
     End Sub
 
