@@ -402,11 +402,11 @@ Partial Friend Class MainForm
         Dim lstAceTypes As New List(Of String)
         Dim strAceType As String
         Dim strApplyonto As String
+        Dim objfrmManageSharepermissionWizard As NTFSSECURITYMANAGEMENTSUITE.frmManageSharePermissionWizard = Nothing
 
 
         Try
 
-            Dim objfrmManageSharepermissionWizard As NTFSSECURITYMANAGEMENTSUITE.frmManageSharePermissionWizard
             ' IsLocationChanged is False only while the wizard is being constructed and is True
             ' again before it is shown. Code that reads it from the wizard's constructor sees
             ' False.
@@ -432,7 +432,7 @@ Partial Friend Class MainForm
                 strApplyonto = objfrmManageSharepermissionWizard._domainComboBox.SelectedItem.ToString
 
 
-                Dim objProcess = New Process()
+                Using objProcess As New Process()
                 ' No command-line arguments are passed, so this call does not hand the selections
                 ' read above to the evaluator. The executable must sit in the application's
                 ' startup folder.
@@ -445,6 +445,7 @@ Partial Friend Class MainForm
                 ' WaitForExit has no timeout, so this UI thread and the main window stay blocked
                 ' until the evaluator process ends.
                 objProcess.WaitForExit()
+                End Using
 
                 ReportHelpers.LoadAppliedManageSharepermissionsDetail("<Manage Share Permissions>", slstSelectedShares, slstSelectedAccounts, slstSelectedPermission, strAceType, "", strApplyonto)
 
@@ -453,6 +454,8 @@ Partial Friend Class MainForm
 
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, ex.Message, MODULE_NAME, "ManageSharePermissions")
+        Finally
+            If objfrmManageSharepermissionWizard IsNot Nothing Then objfrmManageSharepermissionWizard.Dispose()
         End Try
 
 
