@@ -69,6 +69,7 @@ Partial Friend Class MainForm
                 _frmSVWizard.IsInputFromActionPane = True
             End If
             _frmSVWizard.ShowDialog()
+            _frmSVWizard.Dispose()
             _frmSVWizard = Nothing
 
             If (Not (r_info.IsDialogCancelled)) Then
@@ -143,6 +144,7 @@ Partial Friend Class MainForm
 
 
             pswizard.ShowDialog()
+            pswizard.Dispose()
             pswizard = Nothing
             If Not ri.IsDialogCancelled Then
                 AppConstants.IsLocationChanged = False
