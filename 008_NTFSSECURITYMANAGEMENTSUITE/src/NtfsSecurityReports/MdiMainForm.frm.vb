@@ -173,7 +173,8 @@ Partial Class MainForm
 #Region "Printing Code"
 
     Public Sub PreviewReport()
-        ' Any failure moves on to the next statement, so the preview can end without a message.
+        ' A failure before the preview moves on to the next statement; a preview that fails shows
+        ' the error message.
         On Error Resume Next
 
         Dim objPrinter As Object
@@ -226,10 +227,15 @@ Partial Class MainForm
         objPrinter.SourceGrid = CObj(ActiveMdiChild).Grd1
         Windows.Forms.Cursor.Current = Cursors.Default
 
+        On Error GoTo PreviewErr
         objPrinter.ShowPreview()
 
         objPrinter = Nothing
+        Exit Sub
 
+PreviewErr:
+        Windows.Forms.Cursor.Current = Cursors.Default
+        MsgBox(Err.Description, vbExclamation, GStr_MsgCap)
     End Sub
 
     Public Sub PrintReport()
@@ -281,10 +287,14 @@ Partial Class MainForm
         objPrinter.TitleSeprator = True
         objPrinter.SourceGrid = CObj(ActiveMdiChild).Grd1
 
+        On Error GoTo PrintErr
         objPrinter.PrintReport()
 
         objPrinter = Nothing
+        Exit Sub
 
+PrintErr:
+        MsgBox(Err.Description, vbExclamation, GStr_MsgCap)
     End Sub
 
 #End Region
