@@ -77,7 +77,10 @@ Namespace NtfsSecurityReports
 
                     ' Only a new task gets its row in the schedule main table. An edited task
                     ' already has one.
-                    If gTaskSettings.Mode = "Create" Then SaveTaskInDb(Trim(TxtTaskName.Text))
+                    If gTaskSettings.Mode = "Create" Then
+                        SaveTaskInDb(Trim(TxtTaskName.Text))
+                        result1 = result1 And Not gTaskSettings.TaskError
+                    End If
 
                     ' In edit mode the options rows are keyed by the task name. In create mode
                     ' they are written with an empty name.
@@ -407,8 +410,9 @@ CleanUp:
             End If
             Exit Sub
 ErrorHandler:
-            ' The error is logged and the caller is not told that the insert failed.
+            ' The error is logged and noted in the task settings so the caller sees that the insert failed.
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmPowerExport", "SaveTaskInDB")
+            gTaskSettings.TaskError = True
             Resume CleanUp
         End Sub
 #End Region
