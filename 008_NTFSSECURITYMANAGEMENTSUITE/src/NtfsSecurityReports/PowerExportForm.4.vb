@@ -11,8 +11,8 @@ Partial Friend Class PowerExportForm
     Private Function LoadTaskDetails(ByRef taskName As String, _
                          ByRef details As ReportSettings) As Boolean
         ' With On Error Resume Next, any failing late-bound call is skipped and the next line
-        ' runs. The result reflects only the scheduler creation step, and fields whose reads fail
-        ' keep their prior values.
+        ' runs. The result reflects the scheduler creation step and the job and schedule reads,
+        ' and fields whose reads fail keep their prior values.
         On Error Resume Next
         Dim success As Boolean
         Dim job As Object
@@ -44,6 +44,11 @@ Partial Friend Class PowerExportForm
         schedule = job.Schedule(1)
         details.m_strRunAs = job.Account
         details.m_lScheduleType = schedule.ScheduleType
+        If Err.Number <> 0 Then
+            NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "ModGlob", "GetTaskDetails")
+            Err.Clear()
+            Return False
+        End If
         ' The schedule type picks which scheduler query fills details. 0 reads a day interval, 1
         ' weekly info, 2 monthly dates, 3 monthly weekday info and 4 the start date. 5 and 6 read
         ' nothing, and 7 reads idle time.
@@ -75,12 +80,12 @@ Partial Friend Class PowerExportForm
                 details.m_varvmsMax = monthsSel
         End Select
         ' Only types 0 to 4 carry dates, a start time and repeat data. For type 4, the start date
-        ' set above is replaced here in MM/dd/yyyy form.
+        ' set above is replaced here in the current culture's form, which CDate reads back.
         Select Case schedule.ScheduleType
             Case 0 To 4
                 Dim repeatCount As Object = Nothing, repeatDuration As Object = Nothing, repeatEnd As Object = Nothing
-                details.m_strStartDate = Format(schedule.StartDate, "MM/dd/yyyy")
-                details.m_strEndDate = Format(schedule.EndDate, "MM/dd/yyyy")
+                details.m_strStartDate = FormatDateTime(CDate(schedule.StartDate), DateFormat.GeneralDate)
+                details.m_strEndDate = FormatDateTime(CDate(schedule.EndDate), DateFormat.GeneralDate)
                 details.m_strStartTime = schedule.StartTime
                 details.m_blnEndDate = (schedule.EndDate <> "")
                 schedule.GetRepeatTask(repeatCount, repeatDuration, repeatEnd)
