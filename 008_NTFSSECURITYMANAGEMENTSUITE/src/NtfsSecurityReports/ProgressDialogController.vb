@@ -269,7 +269,11 @@ Friend Class ProgressDialogController
   Public Sub ShowMarquee(ByVal blnShow As Boolean)
     If Not objProgressDlg Is Nothing AndAlso _
       m_blnDialogDisplayed Then
-      objProgressDlg.ProgressIndicator.Style = ProgressBarStyle.Marquee
+      If blnShow Then
+        objProgressDlg.ProgressIndicator.Style = ProgressBarStyle.Marquee
+      Else
+        objProgressDlg.ProgressIndicator.Style = ProgressBarStyle.Blocks
+      End If
     End If
 
 
