@@ -120,7 +120,7 @@ Partial Module ReportHelpers
                 .GDt_TreeLastRefresh = TreeLastRefreshed
 
                 If GObj_DataHandler.GStr_Resource = "Domains" Or GObj_DataHandler.GStr_Resource = "Resources" Then
-                    NodeClicked(AFrm, True, .AFrm.ReportDate, .afrm.ReportStatus, True)
+                    NodeClicked(AFrm, True, .ReportDate, .ReportStatus, True)
                 Else
                     NodeClicked(AFrm, True, LStr_Tab, LStr_Domain_Host, True)
                 End If
