@@ -26,7 +26,7 @@ Partial Module ReportHelpers
                 LInt_Selected = LInt_Selected + 1
             End If
 
-            LNode_Loop.Checked = True
+            LNode_Loop.Checked = IIf(blnCheck, True, False)
 
             LNode_Loop = LNode_Loop.NextNode
 
@@ -409,7 +409,7 @@ Err_Reset:
                 LStr_Report = .Nodes(LSh_Loop).Text
                 If LStr_Report = strReportName Then
                     .Nodes.Remove(LSh_Loop)
-                    LSh_Loop = 1
+                    LSh_Loop = 0
                 Else
                     LSh_Loop = LSh_Loop + 1
                 End If
