@@ -39,9 +39,9 @@ Partial Module ReportHelpers
                      Optional ByRef blnHostInput1 As Boolean = False, _
                      Optional ByRef blnHostInput2 As Boolean = False, Optional ByRef blnHostInput3 As Boolean = False)
 
-        ' Any failing open, delete, insert or field read is skipped and the next statement runs. A
-        ' partial copy therefore ends with no error reaching the caller.
-        On Error Resume Next
+        ' Any failing open, delete, insert or field read stops the copy; the error is logged and
+        ' the connections are closed.
+        On Error GoTo SaveTaskSettingsErr
 
         Dim objCnnFromDb As Object
         Dim objCnnToDb As Object, objRS As Object
@@ -273,6 +273,18 @@ Partial Module ReportHelpers
         objRS = Nothing
         objCnnFromDb = Nothing
 
+        objCnnToDb = Nothing
+        Exit Sub
+
+SaveTaskSettingsErr:
+        WriteToLog(Err.Number, Err.Description, "mGlob", "SaveTaskSettings")
+        On Error GoTo -1
+        On Error Resume Next
+        objRS.Close()
+        CloseConnection(objCnnToDb)
+        CloseConnection(objCnnFromDb)
+        objRS = Nothing
+        objCnnFromDb = Nothing
         objCnnToDb = Nothing
 
     End Sub
