@@ -147,7 +147,7 @@ Partial Module ReportHelpers
                                     rsDestination("Folder Level").Value = rsSource("Folder Level").Value
                                     rsDestination("Include subFolders").Value = rsSource("Include subFolders").Value
                                     rsDestination("DomainName").Value = rsSource("DomainName").Value
-                                    If rsDestination("ServerName").Value = rsDestination("Folder Path").Value Then blnIsShareServer = True
+                                    If Not IsDBNull(rsDestination("ServerName").Value) AndAlso Not IsDBNull(rsDestination("Folder Path").Value) AndAlso rsDestination("ServerName").Value = rsDestination("Folder Path").Value Then blnIsShareServer = True
                                     rsDestination("IsEnumerateShare").Value = rsSource("IsEnumerateShare").Value
                                     rsDestination.Update()
                                 Else
@@ -157,7 +157,7 @@ Partial Module ReportHelpers
                                     rsDestination("Folder Level").Value = rsSource("Folder Level").Value
                                     rsDestination("Include subFolders").Value = rsSource("Include subFolders").Value
                                     rsDestination("DomainName").Value = rsSource("DomainName").Value
-                                    If rsDestination("ServerName").Value = rsDestination("Folder Path").Value Then blnIsShareServer = True
+                                    If Not IsDBNull(rsDestination("ServerName").Value) AndAlso Not IsDBNull(rsDestination("Folder Path").Value) AndAlso rsDestination("ServerName").Value = rsDestination("Folder Path").Value Then blnIsShareServer = True
                                     rsDestination("IsEnumerateShare").Value = rsSource("IsEnumerateShare").Value
                                     rsDestination.Update()
                                 End If
