@@ -231,7 +231,7 @@ Partial Module ReportHelpers
                     objAccountsListTable.AddNew()
                     If Not ISEmpty(Trim(strTaskName)) Then objAccountsListTable("TaskName").Value = strTaskName
                     objAccountsListTable("ServerName").Value = strHostName
-                    objAccountsListTable("Account Name").Value = objListView.Rows(lngCounter)
+                    objAccountsListTable("Account Name").Value = objListView.Rows(lngCounter).Cells(0).Value
                     objAccountsListTable("ReportID").Value = strReportID
 
                     objAccountsListTable.Update()
