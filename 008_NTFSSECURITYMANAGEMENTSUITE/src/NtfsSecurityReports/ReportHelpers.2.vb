@@ -243,6 +243,21 @@ Partial Friend Module ReportHelpers
                 CloseDBConnectionEx(lConnection)
             End If
         Catch ex As Exception
+            Try
+                If lstrHasOpenDB = True Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                        CloseRecordset(lRecordset, True)
+                    Else
+                        CloseRecordsetEx(lRecordset)
+                    End If
+                End If
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    CloseConnection(lConnection)
+                Else
+                    CloseDBConnectionEx(lConnection)
+                End If
+            Catch
+            End Try
             If lConnection Is Nothing = False Then
                 lConnection = Nothing
             End If
