@@ -3,6 +3,9 @@ Imports VB = Microsoft.VisualBasic
 Namespace NtfsSecurityReports
 Partial Module ReportHelpers
 
+    Private ReadOnly _subFoldersBoldFont As New Font(Control.DefaultFont, FontStyle.Bold)
+    Private ReadOnly _subFoldersRegularFont As New Font(Control.DefaultFont, FontStyle.Regular)
+
     ''' <summary>
     ''' Loads the query result into Grd, replacing the columns and taking headers from the query or
     ''' the tab-separated header string when blnClearGrid is True, and otherwise appending rows to
@@ -99,7 +102,7 @@ Partial Module ReportHelpers
                 For i = 0 To _grdRows.ColumnCount - 1
                     ' Null database values become empty strings.
                     _grdRows.Rows(_grdRows.RowCount - 1).Cells(i).Value = CStr(ValueOrDefault(_dbDataRow.Item(i), ""))
-                    If _grdRows.Columns(i).HeaderText = "Sub-folders" Then
+                    If _grdRows.Columns(i).HeaderText = "Sub-folders" AndAlso i < _grdRows.ColumnCount - 1 Then
                         If _grdRows.ColumnCount > 1 Then
                             ' Setting CurrentCell moves the selection to the cell right of
                             ' "Sub-folders". The font below is applied to that cell.
@@ -110,10 +113,10 @@ Partial Module ReportHelpers
                         End If
                         If _blnFinalSig = True Then
                             _grdRows.CurrentCell.Style.Font = _
-                            New Font(Control.DefaultFont, FontStyle.Bold)
+                            _subFoldersBoldFont
                         Else
                             _grdRows.CurrentCell.Style.Font = _
-                            New Font(Control.DefaultFont, FontStyle.Regular)
+                            _subFoldersRegularFont
                         End If
                     End If
                 Next i
