@@ -28,8 +28,7 @@ Partial Module ReportHelpers
         zSQLDomainList_rst = Nothing
         blnOpen = False
         blnRecordsetOpen = False
-        ' Never set to False anywhere below, so callers always get True, even after an error or
-        ' the early exit.
+        ' Set to False only on the error path below, so the early exit still returns True.
         LoadDomainNodes = True
         ' Clearing both tables leaves tblDomains empty, so the check below always collects the
         ' domain list again.
@@ -78,6 +77,8 @@ Partial Module ReportHelpers
                 ' fresh connection below.
                 CloseRecordsetEx(zSQLDomainList_rst)
                 CloseDBConnectionEx(zSQLDomainList_conn)
+                zSQLDomainList_rst = Nothing
+                zSQLDomainList_conn = Nothing
             End If
             vDM = Nothing
 
@@ -138,9 +139,9 @@ Partial Module ReportHelpers
 
                     Else
 
-                        If ShowOnlyDomain.Nodes.ContainsKey(zNTFSSADomainList_rst("Domain Name").Value) = False Then
-                            ' The key is empty here; the node's Name is set further down.
-                            ObjTreeNode = ShowOnlyDomain.Nodes.Add("", zNTFSSADomainList_rst("Domain Name").Value, Value, Value)
+                        If ShowOnlyDomain.Nodes.ContainsKey(VB.IIf(SubTreeScanning = False AndAlso ShowOnlyDomain.FindForm().Name = "frmChooseComputers", "D", "") & zNTFSSADomainList_rst("Domain Name").Value) = False Then
+                            ' Keyed by domain name; on the choose-computers form the Name gets its prefix further down.
+                            ObjTreeNode = ShowOnlyDomain.Nodes.Add(zNTFSSADomainList_rst("Domain Name").Value, zNTFSSADomainList_rst("Domain Name").Value, Value, Value)
 
                         End If
                     End If
@@ -185,6 +186,9 @@ GetDomainEx_Resume:
 
 GetDomainEx_Error:
         mGlob.WriteToLog(Err.Number, Err.Description, "mGlob", "GetDomainEx")
+        LoadDomainNodes = False
+        If Not zSQLDomainList_rst Is Nothing Then CloseRecordsetEx(zSQLDomainList_rst)
+        If Not zSQLDomainList_conn Is Nothing Then CloseDBConnectionEx(zSQLDomainList_conn)
 
         Resume GetDomainEx_Resume
     End Function
