@@ -59,10 +59,12 @@ Partial Module ReportHelpers
  arkInfo.GetComputersInDomain(domainName, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAMain.lst", True), 0)
 
  If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
- ' The discovery recordset and connection are closed here; the L0 cleanup only handles the ones
- ' opened for reading.
+ ' The discovery recordset and connection are closed here; the L0 cleanup closes them only if
+ ' they are still set.
  CloseRecordsetEx(sqlRecordset)
  CloseDBConnectionEx(sqlConnection)
+ sqlRecordset = Nothing
+ sqlConnection = Nothing
  End If
  arkInfo = Nothing
  End If
@@ -225,6 +227,8 @@ L0:
  Else
  CloseRecordsetEx(recordset)
  CloseDBConnectionEx(connection)
+ If Not sqlRecordset Is Nothing Then CloseRecordsetEx(sqlRecordset)
+ If Not sqlConnection Is Nothing Then CloseDBConnectionEx(sqlConnection)
  End If
  Exit Function
 L1:
