@@ -95,6 +95,7 @@ blnIncludeSubFolderOption As Boolean, ByRef iSubFolderLevelOption As Short) As O
             objConn.Close()
         End If
 L0:
+        If Err.Number <> 0 Then mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "GetFolderOptionsForSharedFolder_org")
         If objRs IsNot Nothing Then
             If objRs.State Then objRs.Close()
         End If
