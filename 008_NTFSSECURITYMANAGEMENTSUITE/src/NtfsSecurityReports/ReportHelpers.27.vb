@@ -329,7 +329,8 @@ L1:
                 ' Entries are keyed by their display text, so archives that show the same date and
                 ' time appear once.
                 If Displayarea.Items.ContainsKey(combvalue) = False Then
-                    Displayarea.Items.Add(combvalue, combvalue, "")
+                    itemx.Name = combvalue
+                    Displayarea.Items.Add(itemx)
                 End If
             Next
         Catch ex As Exception
@@ -506,6 +507,7 @@ L1:
                 Next
 
                 If subitems.Count = 0 Then
+                    dsxx.WriteXml(Path.Combine(My.Application.Info.DirectoryPath, "ReferenceSelecteddetails.xml"))
                     Exit Sub
 
                 End If
@@ -623,11 +625,11 @@ L1:
         Dim previousdisplayeditem As ListViewItem
         Try
 
-            ' Matching runs over every item in the list view, not only the items in one group.
+            ' Matching runs only over the items in the given group.
             For Each previousitem In items
                 For Each previousdisplayeditem In displayarea.Items
 
-                    If (String.Equals(previousitem, previousdisplayeditem.Text)) Then
+                    If (String.Equals(previousitem, previousdisplayeditem.Text)) AndAlso previousdisplayeditem.Group Is groupname Then
 
                         previousdisplayeditem.Checked = True
 
