@@ -188,6 +188,13 @@ Partial Module ReportHelpers
             End If
         Catch Ex As Exception
             Call NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "GetPreviousSettings")
+            If ADConnectionManager.BackEndDatabase = 0 Then
+                Call CloseRecordset(rsConfig, True)
+                Call CloseConnection(adoConnection)
+            Else
+                Call CloseRecordsetEx(rsConfig)
+                Call CloseDBConnectionEx(adoConnection)
+            End If
         End Try
     End Sub
 
@@ -295,6 +302,13 @@ Partial Module ReportHelpers
             End If
         Catch Ex As Exception
             Call NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "StoreConfigSettings")
+            If ADConnectionManager.BackEndDatabase = 0 Then
+                Call CloseRecordset(rsConfig, True)
+                Call CloseConnection(adoConnection)
+            Else
+                Call CloseRecordsetEx(rsConfig)
+                Call CloseDBConnectionEx(adoConnection)
+            End If
         End Try
     End Sub
 #End Region
