@@ -102,6 +102,8 @@ Partial Module ReportHelpers
                 ' list is opened again for reading.
                 Call CloseRecordsetEx(LO_MyRecordSet)
                 Call CloseDBConnectionEx(LO_MyDBConnection)
+                LO_MyRecordSet = Nothing
+                LO_MyDBConnection = Nothing
             End If
             LO_ARKInfo = Nothing
         End If
@@ -135,12 +137,12 @@ Partial Module ReportHelpers
                     If ABWithRoot Then
                         ' The ContainsKey checks keep a domain from being added twice when the
                         ' tree already holds it.
-                        If Not ATree.Nodes(0).Nodes.ContainsKey(LO_RsDomains("Domain Name").Value) Then
+                        If Not ATree.Nodes(0).Nodes.ContainsKey(LO_RsDomains("Domain Name").Value) AndAlso Not ATree.Nodes(0).Nodes.ContainsKey("D" & LO_RsDomains("Domain Name").Value) Then
                             LO_DomNode = ATree.Nodes(0).Nodes.Add(LO_RsDomains("Domain Name").Value, LO_RsDomains("Domain Name").Value, AStr_SelPict, AStr_SelPict)
                         End If
                     Else
-                        If Not ATree.Nodes.ContainsKey(LO_RsDomains("Domain Name").Value) Then
-                            LO_DomNode = ATree.Nodes.Add("", LO_RsDomains("Domain Name").Value, AStr_SelPict, AStr_SelPict)
+                        If Not ATree.Nodes.ContainsKey(LO_RsDomains("Domain Name").Value) AndAlso Not ATree.Nodes.ContainsKey("D" & LO_RsDomains("Domain Name").Value) Then
+                            LO_DomNode = ATree.Nodes.Add(LO_RsDomains("Domain Name").Value, LO_RsDomains("Domain Name").Value, AStr_SelPict, AStr_SelPict)
                         End If
                     End If
 
@@ -182,6 +184,8 @@ L0:
 
             CloseRecordsetEx(LO_RsDomains)
             CloseDBConnectionEx(LO_connDomains)
+            CloseRecordsetEx(LO_MyRecordSet)
+            CloseDBConnectionEx(LO_MyDBConnection)
 
         End If
 
