@@ -355,7 +355,7 @@ Partial Module ReportHelpers
             End If
             strCondition = "[Profile Name]=" & Quotes(ProfileName)
             'check whether the record count is not zero
-            If GetRecordCount("[" & GetSQLTablesName() & "SCPRUSERtblUserSavedProfiles]", strDBName, strCondition) <> 0 Then
+            If GetRecordCount(IIf(ADConnectionManager.BackEndDatabase = 0, "[tblUserSavedProfiles]", "[" & GetSQLTablesName() & "SCPRUSERtblUserSavedProfiles]"), strDBName, strCondition) > 0 Then
                 blnExists = True
             Else
                 blnExists = False
