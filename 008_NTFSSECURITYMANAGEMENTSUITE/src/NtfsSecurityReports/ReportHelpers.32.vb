@@ -150,6 +150,20 @@ Partial Module ReportHelpers
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "SaveAccountsListForScanProfilePowerExport")
+            If blnStatus Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
+                    CloseRecordset(objRecordSet, True)
+                Else
+                    CloseRecordsetEx(objRecordSet)
+                End If
+            End If
+            If STATUS Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
+                    CloseConnection(objConnection)
+                Else
+                    CloseDBConnectionEx(objConnection)
+                End If
+            End If
         End Try
     End Sub
     ''' <summary>
@@ -236,6 +250,20 @@ Partial Module ReportHelpers
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "SaveAccountsListForScanProfilePowerExport")
+            If blnStatus Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
+                    CloseRecordset(objRecordSet, True)
+                Else
+                    CloseRecordsetEx(objRecordSet)
+                End If
+            End If
+            If STATUS Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
+                    CloseConnection(objConnection)
+                Else
+                    CloseDBConnectionEx(objConnection)
+                End If
+            End If
         End Try
     End Sub
     ''' <summary>
