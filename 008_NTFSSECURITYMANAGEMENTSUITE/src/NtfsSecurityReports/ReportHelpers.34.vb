@@ -126,13 +126,13 @@ Partial Module ReportHelpers
                         ' shown bold when the row's rights are "Same as parent", regular
                         ' otherwise.
                         If .Columns(i).HeaderText = "Sub-Folders" Then
-                            If .ColumnCount > 1 Then
+                            If i + 1 < .ColumnCount Then
                                 .CurrentCell = .Rows(.RowCount - 1).Cells(i + 1)
-                            End If
-                            If blnSkipNext = True Then
-                                .CurrentCell.Style.Font = New Font(Control.DefaultFont, FontStyle.Bold)
-                            Else
-                                .CurrentCell.Style.Font = New Font(Control.DefaultFont, FontStyle.Regular)
+                                If blnSkipNext = True Then
+                                    .CurrentCell.Style.Font = New Font(Control.DefaultFont, FontStyle.Bold)
+                                Else
+                                    .CurrentCell.Style.Font = New Font(Control.DefaultFont, FontStyle.Regular)
+                                End If
                             End If
                         End If
                     Next
