@@ -12,6 +12,7 @@ Partial Module ReportHelpers
         Dim FoundCol As Boolean
         Dim SameAsParent As Boolean
         Dim ShowMoreIndication As Boolean
+        Dim blnReading As Boolean = False
         Dim oleDbConnection As OleDb.OleDbConnection = Nothing
         Dim oleDbAdapter As OleDbDataAdapter = Nothing, dtaSet As DataSet = Nothing
 
@@ -84,7 +85,9 @@ Partial Module ReportHelpers
             ' Without the new-row placeholder, RowCount matches the rows read, so RowCount - 1 is
             ' always the row just added.
             Grd.AllowUserToAddRows = False
+            blnReading = True
             While OleDbReader.Read
+                blnReading = False
                 lngNumOfRows = lngNumOfRows + 1
                 ' The row total is unknown up front, so the maximum grows with each row read. The
                 ' message shows the value before the increment, e.g. "Displayed 0 of 1" for the
@@ -119,7 +122,9 @@ Partial Module ReportHelpers
                 Next
 
                 pb.Increment()
+                blnReading = True
             End While
+            blnReading = False
             Grid = Nothing
             LockWindowUpdate(0)
         End If
@@ -156,8 +161,14 @@ Partial Module ReportHelpers
         Exit Sub
 ErrHandler:
         ' Errors are logged and execution resumes at the next statement, so a failing cell or row
-        ' is skipped and filling continues.
+        ' is skipped and filling continues. A failing read ends the fill.
         NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "mGolb", "FillGridReader")
+        If blnReading Then
+            LockWindowUpdate(0)
+            My.Forms.MainForm.HidePbar()
+            CloseOLEDBConnection(oleDbConnection)
+            Exit Sub
+        End If
         Resume Next
         LockWindowUpdate(IntPtr.Zero) ' To unlock the locked window
         If Err.Number <> 0 Then
