@@ -101,7 +101,7 @@ Partial Module ReportHelpers
 			'To MAke Up the data already in the grid
 
 			With Grd
-				While reader.Read
+				While ReadNextRow(reader)
 					intRecCount = intRecCount + 1
 					fennodexPro.Maximum = intRecCount
 					MainForm.msg.Text = "Displayed " & fennodexPro.Value & " of " & fennodexPro.Maximum
@@ -196,6 +196,15 @@ L0:
 		End If
 		CloseSQLConnection(cn, True)
 	End Sub
+
+	Private Function ReadNextRow(ByVal rdr As SqlDataReader) As Boolean
+		Try
+			Return rdr IsNot Nothing AndAlso rdr.Read()
+		Catch exp As Exception
+			WriteToLog(Err.Number, exp.Message, "mGlob", "FillGridSQLReader")
+			Return False
+		End Try
+	End Function
 
 	''' <summary>
 	''' Opens a Jet OLE DB connection. Any failure returns False, and dbConnection may then hold an
