@@ -7,9 +7,9 @@ Partial Module ReportHelpers
                                     ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String, _
                                     Optional ByVal blnHideIdenticalPermissions As Boolean = True)
 
-        ' Any failing statement is skipped and the loop carries on, so a bad row leaves a partial
-        ' list and nothing is logged here.
-        On Error Resume Next
+        ' Any failing statement stops the save; the error is logged and the recordset and
+        ' connection are closed.
+        On Error GoTo L1
         ' Int16 limits the loop index to 32767 rows.
         Dim i As Int16
         Dim objcn As Object = Nothing
@@ -94,6 +94,17 @@ Partial Module ReportHelpers
 
             Call CloseDBConnectionEx(objcn)
 
+        End If
+        objrs = Nothing
+        Exit Sub
+
+L1:
+        Call mGlob.WriteToLog(Err.Number, Err.Description, "mGlob", "SaveAccountsListForScanProfileSQLBR")
+        If (Not (objrs Is Nothing)) Then
+            Call CloseRecordsetEx(objrs)
+        End If
+        If (Not (objcn Is Nothing)) Then
+            Call CloseDBConnectionEx(objcn)
         End If
         objrs = Nothing
     End Sub
