@@ -13,14 +13,14 @@ Partial Module ReportHelpers
     ''' table.
     ''' </summary>
     Private Sub MoveExportInfoForTask(ByRef placer As String, ByRef PreRestoreDB As String, ByRef PostRestoreDB As String, ByRef IsSchedule As Boolean, ByVal DispName As String, ByVal ReportPath As String, Optional ByRef TaskName As String = "")
-        ' Any failure jumps to L1, which logs it and returns without raising it. Rows already
-        ' deleted or inserted stay in place, because nothing here rolls them back.
+        ' Any failure jumps to L1, which logs it and returns without raising it. The target changes
+        ' are rolled back, so the target keeps the rows it had before the call.
         On Error GoTo L1
 
         Dim DomainCN As Object = Nothing
         Dim DomainRS As Object = Nothing
         Dim SourceDB As Object = Nothing
-        Dim Postbool, Prebool, Domainbool As Boolean
+        Dim Postbool, Prebool, Domainbool, InTrans As Boolean
         Dim PreRestoreDBTName, PostRestoreDBTName As String
         Dim QryStr, Addd As String
         Dim ADQuery As String
@@ -39,6 +39,8 @@ Partial Module ReportHelpers
         ' (PostRestoreDB), despite the names.
         If Postbool = True Then
             If Prebool = True Then
+                DomainCN.BeginTrans()
+                InTrans = True
                 ' In "Temp" mode the whole target table is emptied and only this task's source
                 ' rows are copied. Otherwise only this task's target rows are removed and every
                 ' source row is copied.
@@ -58,9 +60,10 @@ Partial Module ReportHelpers
                     DomainCN.Execute("Delete from " & PreRestoreDBTName & " Where [TaskName] =" & Quotes(TaskName), , CShort(128))
                 End If
 
-                ' The recordset reads from the source connection, and the inserts below go through
-                ' the target connection.
-                Domainbool = OpenRecordsetEx(SourceDB, DomainRS, ADQuery)
+                ' Both names give the same SQL database and table, so the rows are read through the
+                ' target connection: a read on the source connection would wait on the locks of the
+                ' open transaction.
+                Domainbool = OpenRecordsetEx(DomainCN, DomainRS, ADQuery)
                 If Domainbool = True Then
                     Do While Not DomainRS.EOF()
                         ' Scheduled tasks copy no [File Name] or [Report Title]. Only the
@@ -95,6 +98,8 @@ Partial Module ReportHelpers
                 End If
                 'Closes the database connections
                 CloseDBConnectionEx(SourceDB)
+                DomainCN.CommitTrans()
+                InTrans = False
 
             End If
             CloseDBConnectionEx(DomainCN)
@@ -102,6 +107,10 @@ Partial Module ReportHelpers
 ' Reached after normal completion and after an error, so every handle that is still set gets
 ' closed on both paths.
 L0:
+        If InTrans Then
+            InTrans = False
+            DomainCN.RollbackTrans()
+        End If
         If Not DomainRS Is Nothing Then
             CloseRecordsetEx(DomainRS)
         End If
