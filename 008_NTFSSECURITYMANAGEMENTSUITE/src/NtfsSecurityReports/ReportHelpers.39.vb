@@ -51,7 +51,9 @@ Partial Module ReportHelpers
                                 Src_Conn.Execute("Insert into " & sourceTable & "([Src Name],[RLevel],[STab], [Host Input Option]) " & "values(" & Quotes(Dest_RS("Src Name").value) & "," & Quotes(Dest_RS("RLevel").value) & "," & Quotes(Dest_RS("STab").value) & "," & ValueOrDefault(Dest_RS("Host Input Option").value, 0) & ")")
                             End If
                         End If
+                        Err.Clear()
                         Dest_RS.MoveNext()
+                        If Err.Number <> 0 Then Exit Do
                     Loop
                     Dest_RS.Close()
                 End If
@@ -85,14 +87,18 @@ Partial Module ReportHelpers
                     If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(Dest_Conn, Dest_RS, sourceselect) Then
                         Do While Not Dest_RS.EOF
                             Src_Conn.Execute("Insert into " & sourceTable & "([TaskName],[Report Name],[Domain Name],[Scan Option]) " & "values(" & Quotes(TaskName) & "," & Quotes(Dest_RS("Report Name").value) & "," & Quotes(Dest_RS("Domain Name").value) & "," & Quotes(Dest_RS("Scan Option").value) & ")")
+                            Err.Clear()
                             Dest_RS.MoveNext()
+                            If Err.Number <> 0 Then Exit Do
                         Loop
                         Dest_RS.Close()
                     End If
                     If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(Dest_Conn, Dest_RS, sourceselect1) Then
                         Do While Not Dest_RS.EOF
                             Src_Conn.Execute("Insert into " & sourceTable1 & "([TaskName],[Domain Name],[Host Name]) " & "values(" & Quotes(TaskName) & "," & Quotes(Dest_RS("Domain Name").value) & "," & Quotes(Dest_RS("Host Name").value) & ")")
+                            Err.Clear()
                             Dest_RS.MoveNext()
+                            If Err.Number <> 0 Then Exit Do
                         Loop
                         Dest_RS.Close()
                     End If
@@ -116,8 +122,11 @@ Partial Module ReportHelpers
                             ' Host Input Option is quoted here, unlike the unquoted value written
                             ' to the schedules table.
                             Src_Conn.Execute("INSERT INTO " & sourceHostSetting & "([TaskName], [Report Name], [Host Input Option], [Profile Name], [Profile Type]) " & "VALUES(" & Quotes(TaskName) & "," & Quotes(Dest_RS("Report Name").value) & "," & Quotes(Dest_RS("Host Input Option").value) & "," & Quotes(Dest_RS("Profile Name").value) & "," & Quotes(Dest_RS("Profile Type").value) & ")")
+                            Err.Clear()
                             Dest_RS.MoveNext()
+                            If Err.Number <> 0 Then Exit Do
                         Loop
+                        Dest_RS.Close()
                     End If
                 End If
                 ' Src_Conn is closed only if it opened. Dest_Conn is closed whether or not the
