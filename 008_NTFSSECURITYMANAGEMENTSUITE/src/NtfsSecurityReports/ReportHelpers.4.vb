@@ -316,6 +316,8 @@ Exit_Proc:
 			ElseIf ADConnectionManager.BackEndDatabase = 1 Then
 				CloseRecordsetEx(ARsComputers)
 				CloseDBConnectionEx(ACnComputers)
+				If ARsSQLConnect Is Nothing = False Then CloseRecordsetEx(ARsSQLConnect)
+				If ASConnection Is Nothing = False Then CloseDBConnectionEx(ASConnection)
 			Else
 			End If
 			Exit Function
