@@ -21,15 +21,18 @@ Partial Module ReportHelpers
 
     ''' <summary>
     ''' Copies both criteria tables from the Sm database to the Dm database. Both sides use the same
-    ''' bracketed table names, so only the connections tell source from target.
+    ''' bracketed table names in the same SQL database, so rows are read and written through Dm.
     ''' </summary>
     Private Sub MoveCriteriaInfoOfReportsForTask2(ByRef En As String, ByRef Sm As String, ByRef Dm As String, Optional ByRef TaskName As String = "")
         On Error GoTo ErrHandle
         Dim SrcCon As Object = Nothing
         Dim DCon As Object = Nothing
         Dim SrcRS As Object = Nothing
+        Dim InTrans As Boolean = False
         If OpenDBConnectionEx(SrcCon, Sm) Then
             If OpenDBConnectionEx(DCon, Dm) Then
+                DCon.BeginTrans()
+                InTrans = True
                 Dim DSQL1 As String
                 Dim DSQL2 As String
                 Dim InfotblCriteria1 As String
@@ -46,9 +49,8 @@ Partial Module ReportHelpers
                     DSQL2 = InfotblCriteria2
                     SrcSQL1 = "Select * from " & InfotblCriteria1 & " Where [TaskName] = " & Quotes(TaskName)
                     SrcSQL2 = "Select * from " & InfotblCriteria2 & " Where [TaskName] = " & Quotes(TaskName)
-                    ' 128 is ADO's adExecuteNoRecords. The deletes run before any row is copied
-                    ' and outside a transaction, so an error mid-copy leaves the target cleared
-                    ' and only partly filled.
+                    ' 128 is ADO's adExecuteNoRecords. The deletes run before any row is copied,
+                    ' inside the transaction that is rolled back if the copy does not complete.
                     DCon.Execute("Delete from " & DSQL1, , 128S)
                     DCon.Execute("Delete from " & DSQL2, , 128S)
                 Else
@@ -63,7 +65,9 @@ Partial Module ReportHelpers
                     DCon.Execute("Delete from " & DSQL1 & " Where [TaskName] =" & Quotes(TaskName), , 128S)
                     DCon.Execute("Delete from " & DSQL2 & " Where [TaskName] =" & Quotes(TaskName), , 128S)
                 End If
-                If OpenRecordsetEx(SrcCon, SrcRS, SrcSQL1) Then
+                ' Sm and Dm name the same SQL database and the tables are the same, so the rows are
+                ' read through DCon: a read on SrcCon would wait on the locks of the open transaction.
+                If OpenRecordsetEx(DCon, SrcRS, SrcSQL1) Then
                     Do While Not SrcRS.EOF
                         ' When TaskName is empty, the TaskName column is left out of the insert
                         ' rather than written as an empty string.
@@ -85,7 +89,7 @@ Partial Module ReportHelpers
                 End If
                 ' SrcRS is reused for the second table. The first recordset was closed just above,
                 ' so only one is open at a time.
-                If OpenRecordsetEx(SrcCon, SrcRS, SrcSQL2) Then
+                If OpenRecordsetEx(DCon, SrcRS, SrcSQL2) Then
                     Do While Not SrcRS.EOF
                         If Not ISEmpty(TaskName) Then
                             DCon.Execute("Insert into " & DSQL2 _
@@ -103,12 +107,18 @@ Partial Module ReportHelpers
                     Loop
                     CloseRecordsetEx(SrcRS)
                 End If
+                DCon.CommitTrans()
+                InTrans = False
                 CloseDBConnectionEx(DCon)
             End If
             CloseDBConnectionEx(SrcCon)
         End If
 ' Reached on success and after a logged error. Whatever is still set gets closed here.
 ExitHandle:
+        If InTrans Then
+            InTrans = False
+            DCon.RollbackTrans()
+        End If
         If Not SrcRS Is Nothing Then CloseRecordsetEx(SrcRS)
         If Not SrcCon Is Nothing Then CloseDBConnectionEx(SrcCon)
         If Not DCon Is Nothing Then CloseDBConnectionEx(DCon)
