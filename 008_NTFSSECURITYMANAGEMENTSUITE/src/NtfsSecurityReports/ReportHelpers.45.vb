@@ -177,7 +177,7 @@ L1:     WriteToLog(Err.Number, Err.Description, "mGlob", "GetComputersInDomain_O
                 End If
                 AddNodes_OnlyDC(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
                 'domainerror for WMI
-                If (ANodeDomain.ImageKey = "domainerror") Then
+                If (Not ANodeDomain Is Nothing AndAlso ANodeDomain.ImageKey = "domainerror") Then
                     ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
                     ANodeDomain.ImageKey = "domainerror"
                     ANodeDomain.FirstNode.ImageKey = "computererror"
@@ -188,7 +188,7 @@ L1:     WriteToLog(Err.Number, Err.Description, "mGlob", "GetComputersInDomain_O
             ' Modes other than ADSI and WMI enumerate nothing and show only what tblADServers
             ' already holds.
             AddNodes_OnlyDC(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-            If (ANodeDomain.ImageKey = "domainerror") Then
+            If (Not ANodeDomain Is Nothing AndAlso ANodeDomain.ImageKey = "domainerror") Then
                 ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
                 ANodeDomain.ImageKey = "domainerror"
                 ANodeDomain.FirstNode.ImageKey = "computererror"
@@ -205,8 +205,8 @@ L1:     WriteToLog(Err.Number, Err.Description, "mGlob", "GetComputersInDomain_O
 
     ''' <summary>
     ''' Lists the domain controllers stored in tblADServers for one domain, with the same tree
-    ''' layout as GetComputersInDomain_OnlyDC but with no enumeration. Any exception is swallowed;
-    ''' the tree may be left partly filled, and the handles are only dropped, not closed.
+    ''' layout as GetComputersInDomain_OnlyDC but with no enumeration. Any exception is logged and
+    ''' swallowed; the tree may be left partly filled, and the handles are closed.
     ''' </summary>
     Public Sub AddNodes_OnlyDC(ByRef ATree As TreeView, ByRef ANodeDomain As TreeNode, ByRef ABWithSelectedPicture As Boolean, ByRef AStr_SelPict As String, Optional ByRef AStr_DomainName As String = "", Optional ByRef ABWithRoot As Boolean = True)
         Dim Result As Boolean
@@ -290,6 +290,14 @@ L1:     WriteToLog(Err.Number, Err.Description, "mGlob", "GetComputersInDomain_O
                 CloseDBConnectionEx(ObjConnect)
             End If
         Catch Er As Exception
+            WriteToLog(Err.Number, Err.Description, "mGlob", "AddNodes_OnlyDC")
+            If ADConnectionManager.BackEndDatabase = 0 Then
+                CloseRecordset(ObjReSet, True)
+                CloseConnection(ObjConnect)
+            Else
+                CloseRecordsetEx(ObjReSet)
+                CloseDBConnectionEx(ObjConnect)
+            End If
             If Not ObjConnect Is Nothing Then
                 ObjConnect = Nothing
             End If
