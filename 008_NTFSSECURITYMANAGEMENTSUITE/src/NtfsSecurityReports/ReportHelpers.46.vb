@@ -60,6 +60,8 @@ Partial Module ReportHelpers
             If ADConnectionManager.BackEndDatabase = 1 Then
                 CloseRecordsetEx(objSQLRecordset)
                 CloseDBConnectionEx(objSQLConnection)
+                objSQLRecordset = Nothing
+                objSQLConnection = Nothing
             End If
             objArkInfo = Nothing
         End If
@@ -116,6 +118,8 @@ Partial Module ReportHelpers
 ' Both the normal path and the error handler end here, so the recordset and connection are closed
 ' either way.
 CleanUp:
+        If Not objSQLRecordset Is Nothing Then CloseRecordsetEx(objSQLRecordset)
+        If Not objSQLConnection Is Nothing Then CloseDBConnectionEx(objSQLConnection)
         If ADConnectionManager.BackEndDatabase = 0 Then
             CloseRecordset(objRecordset, True)
             CloseConnection(objConnection)
@@ -181,9 +185,7 @@ ErrorHandler:
                     ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & strTablePrefix & "tblADServers]", ADConnectionManager.GetSQLDBName(), "[Domain Name]=" & Quotes(strDomainName))
                 End If
                 AddNodes_OnlyWORKSTATIONS(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-                ' ANodeDomain is dereferenced here, so this path needs a domain node even when
-                ' ABWithRoot is False.
-                If ANodeDomain.ImageKey = "domainerror" Then
+                If Not (ANodeDomain Is Nothing) AndAlso ANodeDomain.ImageKey = "domainerror" Then
                     ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
                     ANodeDomain.ImageKey = "domainerror"
                     ANodeDomain.FirstNode.ImageKey = "computererror"
@@ -192,7 +194,7 @@ ErrorHandler:
             End If
         Else
             AddNodes_OnlyWORKSTATIONS(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-            If ANodeDomain.ImageKey = "domainerror" Then
+            If Not (ANodeDomain Is Nothing) AndAlso ANodeDomain.ImageKey = "domainerror" Then
                 ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
                 ANodeDomain.ImageKey = "domainerror"
                 ANodeDomain.FirstNode.ImageKey = "computererror"
@@ -293,7 +295,22 @@ ErrorHandler:
             End If
 
         Catch ex As Exception
-            ' On an exception the references are only released, without closing them.
+            ' On an exception the recordset and connection are closed, then the references are released.
+            mGlob.WriteToLog(Err.Number, Err.Description, "mGlob", "AddNodes_OnlyWORKSTATIONS")
+            If Not objRecordset Is Nothing Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    CloseRecordset(objRecordset, True)
+                Else
+                    CloseRecordsetEx(objRecordset)
+                End If
+            End If
+            If Not objConnection Is Nothing Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    CloseConnection(objConnection)
+                Else
+                    CloseDBConnectionEx(objConnection)
+                End If
+            End If
             If Not objConnection Is Nothing Then
                 objConnection = Nothing
             End If
