@@ -155,6 +155,8 @@ Partial Module ReportHelpers
       If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
         CloseRecordsetEx(RsADRecordSet)
         CloseDBConnectionEx(DBConnection)
+        RsADRecordSet = Nothing
+        DBConnection = Nothing
       End If
 
 
@@ -195,6 +197,8 @@ L0:
     Else
       CloseRecordsetEx(RsAD)
       CloseDBConnectionEx(ConAD)
+      CloseRecordsetEx(RsADRecordSet)
+      CloseDBConnectionEx(DBConnection)
     End If
     Exit Function
 L1:
@@ -313,6 +317,8 @@ L1:
       If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
         CloseRecordsetEx(RsADRecordSet)
         CloseDBConnectionEx(DBConnection)
+        RsADRecordSet = Nothing
+        DBConnection = Nothing
       End If
       ARKInfoObj = Nothing
     End If
@@ -357,6 +363,8 @@ L0:
     Else
       CloseRecordsetEx(RsAD)
       CloseDBConnectionEx(ConAD)
+      CloseRecordsetEx(RsADRecordSet)
+      CloseDBConnectionEx(DBConnection)
     End If
     Exit Function
 L1:
