@@ -7,7 +7,7 @@ Partial Module ReportHelpers
 
     ''' <summary>
     ''' Reads every stored row of tblADServers for the chosen domain, without a server-type filter.
-    ''' On an exception the connection and recordset are dropped without the close calls.
+    ''' On an exception the error is logged and the recordset and connection are closed and dropped.
     ''' </summary>
     Public Sub AddComboItems(ByRef cboReference As System.Windows.Forms.ComboBox, ByRef ANodeDomain As String, ByRef ABWithSelectedPicture As Boolean, ByRef AStr_SelPict As String, Optional ByRef AStr_DomainName As String = "", Optional ByRef ABWithRoot As Boolean = True)
         Dim rsMDBCompInAR_All As Object = Nothing
@@ -83,11 +83,22 @@ Partial Module ReportHelpers
                 CloseDBConnectionEx(rsMDBCompInAR_All)
             End If
         Catch ex As Exception
-            If Not rsMDBCompInAR_All Is Nothing Then
-                rsMDBCompInAR_All = Nothing
-            End If
+            WriteToLog(Err.Number, ex.Message, "mGlob", "AddComboItems")
             If Not rsMDBCompInAR Is Nothing Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    CloseRecordset(rsMDBCompInAR, True)
+                Else
+                    CloseRecordsetEx(rsMDBCompInAR)
+                End If
                 rsMDBCompInAR = Nothing
+            End If
+            If Not rsMDBCompInAR_All Is Nothing Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    CloseConnection(rsMDBCompInAR_All)
+                Else
+                    CloseDBConnectionEx(rsMDBCompInAR_All)
+                End If
+                rsMDBCompInAR_All = Nothing
             End If
         End Try
     End Sub
@@ -147,6 +158,8 @@ Partial Module ReportHelpers
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 CloseRecordsetEx(rsComputer)
                 CloseDBConnectionEx(rsMDBCompInAR_base)
+                rsComputer = Nothing
+                rsMDBCompInAR_base = Nothing
             End If
             rsmafERRORX = Nothing
         End If
@@ -195,6 +208,14 @@ L0:
         Else
             CloseRecordsetEx(rsMDBCompInAR)
             CloseDBConnectionEx(rsMDBCompInAR_All)
+            If rsComputer IsNot Nothing Then
+                CloseRecordsetEx(rsComputer)
+                rsComputer = Nothing
+            End If
+            If rsMDBCompInAR_base IsNot Nothing Then
+                CloseDBConnectionEx(rsMDBCompInAR_base)
+                rsMDBCompInAR_base = Nothing
+            End If
         End If
         Exit Function
 L1:
