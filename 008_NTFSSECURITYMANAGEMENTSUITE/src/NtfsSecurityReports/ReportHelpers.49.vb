@@ -81,6 +81,13 @@ Partial Module ReportHelpers
                 CloseDBConnectionEx(LMainConn)
             End If
         Catch exc
+            mGlob.WriteToLog(Err.Number, Err.Description, "mGlob", "AddNodesOnlyDCForCombo")
+            If Not LRecSet Is Nothing Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then CloseRecordset(LRecSet, True) Else CloseRecordsetEx(LRecSet)
+            End If
+            If Not LMainConn Is Nothing Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then CloseConnection(LMainConn) Else CloseDBConnectionEx(LMainConn)
+            End If
             If Not LMainConn Is Nothing Then LMainConn = Nothing
             If Not LRecSet Is Nothing Then LRecSet = Nothing
         End Try
@@ -111,9 +118,9 @@ Partial Module ReportHelpers
         Else
             LStrDomain = AStr_DomainName
         End If
-        ' The result is set to True before any work and never changes, so callers get True even
-        ' after the early exit or a logged error.
-        GetComputersInDomainComboOnlyWorkStations = True
+        ' The result starts as False and is set to True only after the list is filled, so the
+        ' early exit or a logged error returns False.
+        GetComputersInDomainComboOnlyWorkStations = False
         If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             LSqlString = NTFS_MDB_COMPUTER_QUERY
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
@@ -143,6 +150,8 @@ Partial Module ReportHelpers
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 CloseRecordsetEx(LrsSQLConnct)
                 CloseDBConnectionEx(LconnSQLConnct)
+                LrsSQLConnct = Nothing
+                LconnSQLConnct = Nothing
             End If
             LObjARKInfo = Nothing
         End If
@@ -180,9 +189,12 @@ Partial Module ReportHelpers
                 Loop
             End If
         End If
+        GetComputersInDomainComboOnlyWorkStations = True
 ' Both normal completion and the error handler reach this label through Resume, so the recordset
 ' and connection are closed on every path.
 Exit_GetComputersInDomain_OnlyWorkStations:
+        If Not LrsSQLConnct Is Nothing Then CloseRecordsetEx(LrsSQLConnct)
+        If Not LconnSQLConnct Is Nothing Then CloseDBConnectionEx(LconnSQLConnct)
         If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(LRecSet, True)
             CloseConnection(LMainConn)
