@@ -79,6 +79,8 @@ Partial Module ReportHelpers
                 CloseDBConnectionEx(cn)
             End If
         Catch ex As Exception
+            CloseAdoObject(rs)
+            CloseAdoObject(cn)
             If Not cn Is Nothing Then cn = Nothing
             If Not rs Is Nothing Then rs = Nothing
 
@@ -143,6 +145,8 @@ Partial Module ReportHelpers
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "SaveSelectedServerForAccountEnumeration")
+            CloseAdoObject(rs)
+            CloseAdoObject(Cn)
         End Try
     End Sub
 
@@ -203,6 +207,8 @@ Partial Module ReportHelpers
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "GetSavedSearchSearchAccountDetails")
+            CloseAdoObject(rs)
+            CloseAdoObject(Cn)
         End Try
     End Sub
 
@@ -251,7 +257,8 @@ Partial Module ReportHelpers
             End If
 
         Catch ex As Exception
-            Call WriteToLog(lErrNumber, strErrSource, "modGlob", "GetReportStatusWithTableName")
+            lErrNumber = Err.Number
+            strErrSource = Err.Description
             If Not lErrNumber = -2147467259 Then
                 Call WriteToLog(lErrNumber, strErrSource, "modGlob", "GetReportStatusWithTableName")
             End If
@@ -274,5 +281,14 @@ Partial Module ReportHelpers
         ' The return value is the same string written to ReportStatus.
         Return ReportStatus
     End Function
+
+    Private Sub CloseAdoObject(ByVal obj As Object)
+        Try
+            If Not obj Is Nothing Then
+                If obj.State Then obj.Close()
+            End If
+        Catch
+        End Try
+    End Sub
 End Module
 End Namespace
