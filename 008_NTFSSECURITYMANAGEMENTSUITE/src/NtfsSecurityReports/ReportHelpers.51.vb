@@ -246,6 +246,14 @@ Partial Module ReportHelpers
 
         Catch ex As Exception
             Call mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "GetDomainProfileStatus")
+        Finally
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                CloseRecordset(objRS, True)
+                CloseConnection(objConnection)
+            Else
+                CloseRecordsetEx(objRS)
+                CloseDBConnectionEx(objConnection)
+            End If
         End Try
 
     End Sub
