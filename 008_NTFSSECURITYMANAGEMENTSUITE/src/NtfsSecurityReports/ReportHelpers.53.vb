@@ -204,7 +204,7 @@ Partial Module ReportHelpers
 									' This branch only separates DC_KEY. "Server" rows fall
 									' through to the workstation group or the flat list.
 									If strServerType = DC_KEY Then
-										If ANodeDomain IsNot Nothing Then
+										If ANodeDomain IsNot Nothing AndAlso ABWithRoot Then
 											If ANodeDomain.Nodes.ContainsKey(DC_KEY) = False Then
 												nodeTemp = ANodeDomain.Nodes.Add(DC_KEY, DC_TEXT)
 												nodeTemp.Tag = DC_KEY
@@ -234,7 +234,7 @@ Partial Module ReportHelpers
 											nodex.Tag = "server"
 										End If
 									Else
-										If ANodeDomain IsNot Nothing Then
+										If ANodeDomain IsNot Nothing AndAlso ABWithRoot Then
 											If ANodeDomain.Nodes.ContainsKey(WK_KEY) = False Then
 												nodeTemp = ANodeDomain.Nodes.Add(WK_KEY, WK_TEXT)
 												nodeTemp.Tag = WK_KEY
@@ -285,8 +285,28 @@ Partial Module ReportHelpers
 
 			Catch ex As Exception
 
-				' On any error the references are only released. The exception goes no further,
+				' On any error the recordset and connection are closed and released. The exception goes no further,
 				' and the tree keeps whatever nodes were added before the failure.
+				Try
+					If Not rs Is Nothing Then
+						If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+							CloseRecordset(rs, True)
+						Else
+							CloseRecordsetEx(rs)
+						End If
+					End If
+				Catch
+				End Try
+				Try
+					If Not con Is Nothing Then
+						If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+							CloseConnection(con)
+						Else
+							CloseDBConnectionEx(con)
+						End If
+					End If
+				Catch
+				End Try
 				If Not con Is Nothing Then
 					con = Nothing
 				End If
