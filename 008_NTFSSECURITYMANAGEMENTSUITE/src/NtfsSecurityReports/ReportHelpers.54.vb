@@ -86,6 +86,8 @@ Partial Friend Module ReportHelpers
         ' here.
         CloseRecordsetEx(sqlRs)
         CloseDBConnectionEx(sqlConn)
+        sqlRs = Nothing
+        sqlConn = Nothing
       End If
       arkInfo = Nothing
     End If
@@ -341,6 +343,8 @@ ErrHand:
       CloseRecordset(rsServers, True)
       CloseConnection(dbConn)
     Else
+      If sqlRs IsNot Nothing Then CloseRecordsetEx(sqlRs)
+      If sqlConn IsNot Nothing Then CloseDBConnectionEx(sqlConn)
       CloseRecordsetEx(rsServers)
       CloseDBConnectionEx(dbConn)
     End If
