@@ -35,9 +35,10 @@ Partial Module ReportHelpers
         ' allows only one locked window at a time, and the lock is lifted only by the
         ' LockWindowUpdate(0) call at the end of this sub.
         LockWindowUpdate(CInt(ATTreeView.FindForm.Handle.ToInt32))      'disable window update
+        Try
         TmpScanProfilesArr = Nothing
-        ' Processing stays True while the tree is being filled and is set back to False only when
-        ' the sub reaches its end.
+        ' Processing stays True while the tree is being filled and is set back to False when
+        ' the sub ends, even if filling the tree fails.
         Processing = True
                 If AB_Forced Then
                     ATTreeView.Nodes.Clear()
@@ -87,7 +88,7 @@ Partial Module ReportHelpers
                             ATTreeView.Nodes("SCANROOTSlash").Nodes("SCANROOTempty").ForeColor = Color.Blue
                             ATTreeView.Nodes("SCANROOTSlash").Nodes("SCANROOTempty").NodeFont = New System.Drawing.Font("Tahoma", CSng(8.0), System.Drawing.FontStyle.Underline)
                         End If
-                    End If
+                    Else
 
                     For ScanProfilesCnt = 0 To UBound(TmpScanProfilesArr)
 
@@ -185,6 +186,7 @@ Partial Module ReportHelpers
                         End If
 
                     Next ScanProfilesCnt
+                    End If
                     ' The "Add new profile" link is added after all the profile nodes, so in an
                     ' unsorted tree it stays last. The key check keeps a single link across
                     ' repeated calls when AB_Forced is False.
@@ -229,10 +231,12 @@ Partial Module ReportHelpers
                 ATTreeView.SelectedNode = tmpNode
             End If
         End If
+        Finally
         Processing = False
 
         LockWindowUpdate(0&)        're-enable window update
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+        End Try
     End Sub
 
     Public Sub LoadAccountsListForScanProfilePowerExport(ByRef objListView As System.Windows.Forms.DataGridView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String, ByVal strResName As String)
@@ -299,8 +303,22 @@ Partial Module ReportHelpers
             End If
         Catch ex As Exception
             ' Errors are logged and not rethrown. Rows added before the failure stay in the grid,
-            ' and a connection opened before the failure is not closed here.
+            ' and a recordset or connection opened before the failure is closed here.
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(CInt(Err.Number), Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "LoadAccountsListForScanProfilePowerExport")
+            If blnRs = True Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    CloseRecordset(mRs)
+                Else
+                    CloseRecordsetEx(mRs)
+                End If
+            End If
+            If mRet = True Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    CloseConnection(mDB)
+                Else
+                    CloseDBConnectionEx(mDB)
+                End If
+            End If
         End Try
     End Sub
 End Module
