@@ -51,7 +51,7 @@ Partial Module ReportHelpers
 
                 ' AddNodesForUSERS marks the domain node "domainerror" when no rows match; this
                 ' re-applies the error text and images to its first child.
-                If ANodeDomain.ImageKey = "domainerror" Then
+                If Not ANodeDomain Is Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
                     ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
                     ANodeDomain.ImageKey = "domainerror"
                     ANodeDomain.FirstNode.ImageKey = "computererror"
@@ -65,7 +65,7 @@ Partial Module ReportHelpers
         Else
 
             AddNodesForUSERS(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-            If ANodeDomain.ImageKey = "domainerror" Then
+            If Not ANodeDomain Is Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
                 ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
                 ANodeDomain.ImageKey = "domainerror"
                 ANodeDomain.FirstNode.ImageKey = "computererror"
@@ -272,7 +272,27 @@ Partial Module ReportHelpers
 
         Catch ex As Exception
             ' Any error stops loading and leaves the nodes added so far in the tree; the objects
-            ' are only released here, not closed.
+            ' are closed and released here.
+            Try
+                If Not clsRS Is Nothing Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                        CloseRecordset(clsRS, True)
+                    Else
+                        CloseRecordsetEx(clsRS)
+                    End If
+                End If
+            Catch
+            End Try
+            Try
+                If Not clsCnt Is Nothing Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                        CloseConnection(clsCnt)
+                    Else
+                        CloseDBConnectionEx(clsCnt)
+                    End If
+                End If
+            Catch
+            End Try
             If Not clsCnt Is Nothing Then clsCnt = Nothing
             If Not clsRS Is Nothing Then clsRS = Nothing
         Finally
