@@ -88,6 +88,8 @@ Partial Module ReportHelpers
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 CloseRecordsetEx(adoRecordset1)
                 CloseDBConnectionEx(DbConnection)
+                adoRecordset1 = Nothing
+                DbConnection = Nothing
             End If
 
 
@@ -324,6 +326,8 @@ Exit_Sub:
         Else
             CloseRecordsetEx(adoRs)
             CloseDBConnectionEx(adoConn)
+            If adoRecordset1 IsNot Nothing Then CloseRecordsetEx(adoRecordset1)
+            If DbConnection IsNot Nothing Then CloseDBConnectionEx(DbConnection)
         End If
         Exit Function
 
