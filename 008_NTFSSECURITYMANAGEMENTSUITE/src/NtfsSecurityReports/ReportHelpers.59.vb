@@ -243,8 +243,8 @@ Partial Module ReportHelpers
                     ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & lStrSQLTablesName & "tblADServers]", ADConnectionManager.GetSQLDBName, "[" & "Domain Name" & "]=" & Quotes(lstrDomainName))
                 End If
                 AddNodesForEnterprise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-                ' FirstNode is read here, so ANodeDomain must be set and keep at least one child.
-                If ANodeDomain.ImageKey = "domainerror" Then
+                ' FirstNode is read here, so a set ANodeDomain must keep at least one child.
+                If Not (ANodeDomain Is Nothing) AndAlso ANodeDomain.ImageKey = "domainerror" Then
                     ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
                     ANodeDomain.ImageKey = "domainerror"
                     ANodeDomain.FirstNode.ImageKey = "computererror"
@@ -254,7 +254,7 @@ Partial Module ReportHelpers
         Else
 
             AddNodesForEnterprise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-            If ANodeDomain.ImageKey = "domainerror" Then
+            If Not (ANodeDomain Is Nothing) AndAlso ANodeDomain.ImageKey = "domainerror" Then
                 ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
                 ANodeDomain.ImageKey = "domainerror"
                 ANodeDomain.FirstNode.ImageKey = "computererror"
@@ -371,6 +371,20 @@ Partial Module ReportHelpers
             End If
             Exit Sub
         Catch ex As Exception
+            If lBlnRSOpen Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    CloseRecordset(lRsDB, True)
+                Else
+                    CloseRecordsetEx(lRsDB)
+                End If
+            End If
+            If lBlnFound Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    CloseConnection(lCnDB)
+                Else
+                    CloseDBConnectionEx(lCnDB)
+                End If
+            End If
             If Not (lCnDB Is Nothing) Then
                 lCnDB = Nothing
             End If
