@@ -70,6 +70,8 @@ Partial Module ReportHelpers
                 ' here.
                 CloseRecordsetEx(objSQLRS)
                 CloseDBConnectionEx(objSQLConn)
+                objSQLRS = Nothing
+                objSQLConn = Nothing
             End If
             ObjComputers = Nothing
         End If
@@ -141,6 +143,12 @@ L0:
         Else
             CloseRecordsetEx(ObjRecordSet_Renamed)
             CloseDBConnectionEx(ObjConnection_Renamed)
+            If Not objSQLRS Is Nothing Then
+                CloseRecordsetEx(objSQLRS)
+            End If
+            If Not objSQLConn Is Nothing Then
+                CloseDBConnectionEx(objSQLConn)
+            End If
         End If
         Exit Function
 L1:
