@@ -40,9 +40,9 @@ Partial Module ReportHelpers
                 If IsCompareData Then
                     .Add("Source", objExportSettings.SourceName)
                 End If
-                ' Domain or Server is added only when both values are non-empty. Because
-                ' DomainName is then non-empty, the Domain line is the one added.
-                If Not String.IsNullOrEmpty(objExportSettings.DomainName) And Not String.IsNullOrEmpty(objExportSettings.ServerName) Then
+                ' Domain or Server is added when either value is non-empty. Domain is chosen
+                ' whenever DomainName is non-empty.
+                If Not String.IsNullOrEmpty(objExportSettings.DomainName) Or Not String.IsNullOrEmpty(objExportSettings.ServerName) Then
                     If objExportSettings.DomainName <> "" Then
                         .Add("Domain ", objExportSettings.DomainName)
                     Else
@@ -177,6 +177,7 @@ Partial Module ReportHelpers
             End If
             ' This runs after every branch. Legends is empty unless IsLegends was set.
             objReports.EndCustomExportprocess(objappword, Legends)
+            bRet = True
 
         Catch ex As Exception
             ' Err.Number and Err.Description are filled from the caught exception.
@@ -341,6 +342,7 @@ Partial Module ReportHelpers
 
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "EmailReportViewerDataExForPermissionDataUpdated")
+            LockWindowUpdate(0)
             ResultSelect = 0
         Finally
             MyMailer = Nothing
@@ -412,6 +414,7 @@ Partial Module ReportHelpers
             End If
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "ShowReportViewerForPermissionReports")
+            LockWindowUpdate(0)
             ResultSelect = 0
         Finally
             ExportReportsUsingCustomExport = CBool(ResultSelect)
