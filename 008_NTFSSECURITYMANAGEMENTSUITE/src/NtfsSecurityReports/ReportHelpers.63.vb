@@ -48,7 +48,7 @@ Partial Module ReportHelpers
             'Lock the Window
             Windows.Forms.Cursor.Current = Cursors.WaitCursor
             ' Redraw of the form is frozen while the dialog is prepared and shown, and released by
-            ' LockWindowUpdate(0) near the end of the Try block.
+            ' LockWindowUpdate(0) near the end of the Try block or in the Catch.
             LockWindowUpdate(ObjFrm.Handle.ToInt32)
 
             ' Characters not allowed in Windows file names become "_" before the title is handed
@@ -118,10 +118,10 @@ Partial Module ReportHelpers
                     objMailer.AddReportHeader("Generated on", ReportGeneratedDate)
                 End If
                 ' The literal string "Nothing" is the default for an argument the caller did not
-                ' supply. The Server header is written only when strDomainName is passed as an
-                ' empty string; any other domain value is written under Domain.
+                ' supply. The Server header is written when strDomainName is an empty string or
+                ' left at "Nothing"; any other domain value is written under Domain.
                 If (String.IsNullOrEmpty(strDomainName) = False Or String.IsNullOrEmpty(strHostName) = False) AndAlso (strDomainName <> "Nothing" Or strHostName <> "Nothing") Then
-                    If strDomainName <> "" Then
+                    If strDomainName <> "" AndAlso strDomainName <> "Nothing" Then
                         objMailer.AddReportHeader("Domain ", strDomainName)
                     Else
                         objMailer.AddReportHeader("Server ", strHostName)
@@ -147,7 +147,8 @@ Partial Module ReportHelpers
         Catch
             ' Failures are logged through the Err object and not rethrown to the caller.
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "EmailReportViewerDataExForPermissionDataUpdated")
-            intError = 0
+            LockWindowUpdate(0)
+            intError = 1
         Finally
             objMailer = Nothing
             EmailReportViewerDataEXForPermissionDataUpdated = intError
@@ -260,7 +261,7 @@ Partial Module ReportHelpers
                 objMailer.AddReportHeader("Generated on", ReportGeneratedDate)
             End If
             If (String.IsNullOrEmpty(strDomainName) = False Or String.IsNullOrEmpty(strHostName) = False) AndAlso (strDomainName <> "Nothing" Or strHostName <> "Nothing") Then
-                If strDomainName <> "" Then
+                If strDomainName <> "" AndAlso strDomainName <> "Nothing" Then
                     objMailer.AddReportHeader("Domain ", strDomainName)
                 Else
                     objMailer.AddReportHeader("Server ", strHostName)
@@ -278,7 +279,8 @@ Partial Module ReportHelpers
             LockWindowUpdate(0)
         Catch
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "EmailReportViewerDataExUpdated")
-            intError = 0
+            LockWindowUpdate(0)
+            intError = 1
         Finally
             objMailer = Nothing
             EmailReportViewerDataEXUpdated = intError
@@ -344,6 +346,7 @@ Partial Module ReportHelpers
                     Else
                         CloseRecordsetEx(objRecordset)
                     End If
+                    blnRet = False
                 End If
 
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
@@ -357,6 +360,20 @@ Partial Module ReportHelpers
             ' The log entry uses this name rather than the method's own name, so search the log
             ' for it.
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "SaveSelectedServerForAccountEnumeration")
+            If blnRet = True Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    CloseRecordset(objRecordset, True)
+                Else
+                    CloseRecordsetEx(objRecordset)
+                End If
+            End If
+            If blnOpenConnection = True Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    CloseConnection(objConnection)
+                Else
+                    CloseDBConnectionEx(objConnection)
+                End If
+            End If
 
         End Try
 
@@ -417,6 +434,7 @@ Partial Module ReportHelpers
                     Else
                         CloseRecordsetEx(objRecordset)
                     End If
+                    blnRet = False
 
                 End If
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
@@ -428,6 +446,20 @@ Partial Module ReportHelpers
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "GetReportDetailsforGrant")
+            If blnRet = True Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    CloseRecordset(objRecordset, True)
+                Else
+                    CloseRecordsetEx(objRecordset)
+                End If
+            End If
+            If blnOpenConnection = True Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    CloseConnection(objConnection)
+                Else
+                    CloseDBConnectionEx(objConnection)
+                End If
+            End If
 
         End Try
 
