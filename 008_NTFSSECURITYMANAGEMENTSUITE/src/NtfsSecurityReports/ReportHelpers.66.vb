@@ -34,7 +34,7 @@ Partial Module ReportHelpers
                 If blnRs = True Then
                     If (Err.Number = 0) Then
                         While Not (GobjRs.Eof)
-                            If (Not IsDBNull(GobjRs("Folder Path").value.ToString)) Then
+                            If (Not IsDBNull(GobjRs("Folder Path").value)) Then
                                 lstItems.Add(GobjRs("Folder Path").value.ToString)
                             End If
 
@@ -58,6 +58,7 @@ Partial Module ReportHelpers
 
         Catch GENEx As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "GetSavedSearchShareFolderListforApplyCAP")
+            CloseAfterError(GobjRs, GobjDbConn, blnRs, blnCn)
         End Try
     End Sub
 
@@ -94,7 +95,7 @@ Partial Module ReportHelpers
                         While Not (GobjRs.Eof)
                             ind = ind + 1
                             ReDim Preserve lstItems(ind)
-                            If (Not IsDBNull(GobjRs("Folder Path").value.ToString)) Then
+                            If (Not IsDBNull(GobjRs("Folder Path").value)) Then
                                 lstItems(ind - 1) = GobjRs("Folder Path").value.ToString
                             End If
 
@@ -116,6 +117,7 @@ Partial Module ReportHelpers
 
         Catch GENEx As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "GetManagerSavedShareFolderList")
+            CloseAfterError(GobjRs, GobjDbConn, blnRs, blnCn)
         End Try
     End Sub
 
@@ -169,6 +171,7 @@ Partial Module ReportHelpers
 
         Catch GENEx As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "GetManagerSelectedAceList")
+            CloseAfterError(GobjRs, GobjDbConn, blnRs, blnCn)
         End Try
     End Sub
 
@@ -226,6 +229,7 @@ Partial Module ReportHelpers
 
         Catch GENEx As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "GetSelectedAceList")
+            CloseAfterError(GobjRs, GobjDbConn, blnRs, blnCn)
         End Try
     End Sub
 
@@ -285,6 +289,30 @@ Partial Module ReportHelpers
             End If
         Catch GENEx As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "GetReportDetailsforCopy")
+            CloseAfterError(GobjRs, GobjDbConn, blnRs, blnCn)
+        End Try
+    End Sub
+
+    Private Sub CloseAfterError(ByRef objRs As Object, ByRef objConn As Object, ByVal blnRs As Boolean, ByVal blnCn As Boolean)
+        Try
+            If blnRs = True Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    CloseRecordset(objRs)
+                Else
+                    CloseRecordsetEx(objRs)
+                End If
+            End If
+        Catch
+        End Try
+        Try
+            If blnCn = True Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    CloseConnection(objConn)
+                Else
+                    CloseDBConnectionEx(objConn)
+                End If
+            End If
+        Catch
         End Try
     End Sub
 
