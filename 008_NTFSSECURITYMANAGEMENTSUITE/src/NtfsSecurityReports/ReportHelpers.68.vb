@@ -6,11 +6,11 @@ Partial Friend Module ReportHelpers
     'Get details of selected apply rules from tblCopySelectedApplyRules
     Public Sub GetSelectedApplyRulesforCopy(ByVal strTaskName As String, ByRef ResetAllExplicitAccount As Boolean, ByRef RemoveExplicit As Boolean, ByRef ResetExistAccount As Boolean, ByRef ModifyExistAccount As Boolean, ByRef AllowInheritance As Boolean, ByRef Copyinheritance As Boolean, ByRef RemoveInheritance As Boolean, ByRef SelectAll As Boolean, ByRef SelectExplicitOnly As Boolean, ByRef SelectInheritOnly As Boolean, ByRef IncludeDescendants As Boolean)
         ' Fills eleven flags from the tblCopySelectedApplyRules row whose TaskName matches.
+        Dim cnCN As Object
+        Dim rsRs As Object
+        Dim blnDBfound As Boolean
+        Dim blnisOpen As Boolean
         Try
-            Dim cnCN As Object
-            Dim rsRs As Object
-            Dim blnDBfound As Boolean
-            Dim blnisOpen As Boolean
             blnDBfound = False
             blnisOpen = False
             ' Backend 0 uses ADODB objects created here and the plain table names. Any other value
@@ -70,6 +70,7 @@ Partial Friend Module ReportHelpers
             ' Any exception is logged and swallowed, so the caller gets no signal. Flags assigned
             ' before the failure keep their new values and the rest keep the caller's.
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "GetSelectedApplyRulesforCopy")
+            CloseReportObjects(cnCN, rsRs, blnDBfound, blnisOpen)
         End Try
     End Sub
 
@@ -102,8 +103,8 @@ Partial Friend Module ReportHelpers
                 If blnisOpen = True Then
                     If Err.Number = 0 Then
                         Do While Not rsRs.Eof
-                            strItem = rsRs("Name").value.ToString
-                            If Not (IsDBNull(strItem)) Then
+                            If Not (IsDBNull(rsRs("Name").value)) Then
+                                strItem = rsRs("Name").value.ToString
                                 ' Checking Contains before Add keeps the list free of duplicates,
                                 ' including names the caller already put in it. New names keep the
                                 ' order they are read in.
@@ -163,7 +164,7 @@ Partial Friend Module ReportHelpers
                 End If
                 If blnisOpen = True Then
                     Do While Not rsRs.Eof
-                        If Not (IsDBNull(rsRs("Name").value.ToString)) Then
+                        If Not (IsDBNull(rsRs("Name").value)) Then
                             strName = rsRs("Name").value.ToString
                             ' Same duplicate rule as the ACE list: a name already present is
                             ' skipped.
@@ -198,11 +199,11 @@ Partial Friend Module ReportHelpers
     ''' every ByRef value stays as the caller passed it.
     ''' </summary>
     Public Sub GetSelectedRevokeLevels(ByVal strTaskName As String, ByRef ApplyUpto As Boolean, ByRef ApplyOnlyon As Boolean, ByRef ApplyAfter As Boolean, ByRef ApplyLeafNodes As Boolean, ByRef Subfolderlevels As Integer, ByRef RevokeSuffix As String)
+        Dim cnCN As Object
+        Dim rsRs As Object
+        Dim blnDBfound As Boolean
+        Dim blnisOpen As Boolean
         Try
-            Dim cnCN As Object
-            Dim rsRs As Object
-            Dim blnDBfound As Boolean
-            Dim blnisOpen As Boolean
             blnDBfound = False
             blnisOpen = False
             If ADConnectionManager.BackEndDatabase = 0 Then
@@ -249,6 +250,28 @@ Partial Friend Module ReportHelpers
 
         Catch e1 As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "GetSelectedRevokeLevels")
+            CloseReportObjects(cnCN, rsRs, blnDBfound, blnisOpen)
+        End Try
+    End Sub
+
+    Private Sub CloseReportObjects(ByRef cnCN As Object, ByRef rsRs As Object, ByVal blnDBfound As Boolean, ByVal blnisOpen As Boolean)
+        Try
+            If blnisOpen = True Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    CloseRecordset(rsRs, True)
+                Else
+                    CloseRecordsetEx(rsRs)
+                End If
+            End If
+            If blnDBfound = True Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    CloseConnection(cnCN)
+                Else
+                    CloseDBConnectionEx(cnCN)
+                End If
+            End If
+        Catch e1 As Exception
+            WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "CloseReportObjects")
         End Try
     End Sub
 
