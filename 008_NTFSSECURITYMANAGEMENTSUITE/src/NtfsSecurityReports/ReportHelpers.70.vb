@@ -121,6 +121,7 @@ Partial Module ReportHelpers
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "GetSelectedAccountsForRevoke")
+            lstItems.Clear()
         End Try
 
         ' Always returns a list, which is empty when the backend is unknown, the open fails or no
@@ -159,7 +160,7 @@ Partial Module ReportHelpers
                 If (blnOpen) Then
                     Dim strSID As String
                     While Not rsDB.Eof
-                        If Not IsDBNull(rsDB("SID").value.ToString) Then
+                        If Not IsDBNull(rsDB("SID").value) Then
                             strSID = rsDB("SID").value.ToString
                             ' Keeps each SID once, including SIDs already in the list from earlier
                             ' calls. For example, rows S1, S2, S1 added to a list holding S2 leave
@@ -332,11 +333,11 @@ Partial Module ReportHelpers
                     blnOpen = mGlob.OpenRecordsetEx(cnDB, rsDB, "Select * from [PermissionManagertblReplaceSearchReports] where [TaskName]=" & Quotes(ReportName))
                 End If
 
-                ' With no matching row the recordset is at EOF. Reading a field then raises an ADO
-                ' error that the Catch logs, leaving the outputs as the caller passed them.
+                ' With no matching row the recordset is at EOF, so no field is read and the
+                ' outputs stay as the caller passed them.
                 If (blnOpen) Then
                     Err.Clear()
-                    If (Err.Number = 0) Then
+                    If (Err.Number = 0) AndAlso Not rsDB.EOF Then
                         Description = rsDB("Description").value.ToString
                         strType = rsDB("Type").value.ToString
                         UserProfileName = rsDB("UserProfile").value.ToString
