@@ -118,7 +118,7 @@ Partial Module ReportHelpers
                     If Err.Number = 0 Then
                         Do While Not oRecordset.Eof
                             ReplaceAceList = oRecordset("Name").value.tostring
-                            If Not IsDBNull(ReplaceAceList) Then
+                            If Not IsDBNull(oRecordset("Name").value) Then
                                 lstItem = ReplaceAceList
                             End If
                             oRecordset.Movenext()
@@ -184,7 +184,7 @@ Partial Module ReportHelpers
                     Do While Not oRecordset.Eof
 
                         'Get Permissions Selected for Allow from Permissions recordset
-                        If Not IsDBNull(oRecordset("Name").value.tostring) Then
+                        If Not IsDBNull(oRecordset("Name").value) Then
                             perm = oRecordset("Name").value.tostring
                             If Not lstSelectedAllowPerm.Contains(oRecordset("Name").value.tostring) Then
                                 lstSelectedAllowPerm.Add(oRecordset("Name").value.tostring)
@@ -280,8 +280,8 @@ Partial Module ReportHelpers
 #Region "Revoke Permissions - Get Values"
 
     ''' <summary>
-    ''' Reads only the row the recordset is positioned on when it opens; there is no loop and no Eof
-    ''' check. The ReportName parameter shadows the module-level ReportName field, so that field is
+    ''' Reads only the row the recordset is positioned on when it opens; there is no loop, and at Eof
+    ''' nothing is read. The ReportName parameter shadows the module-level ReportName field, so that field is
     ''' neither read nor changed here.
     ''' </summary>
     Public Sub GetReportDetailsforRevoke(ByVal ReportName As String, ByRef blnIsAllUsers As Boolean, ByRef UserProfileName As String, ByRef ShareProfileName As String, Optional ByRef Description As String = Nothing, Optional ByRef User As Boolean = True, Optional ByVal LocalGroup As Boolean = True, Optional ByVal GlobalGroup As Boolean = True)
@@ -317,7 +317,7 @@ Partial Module ReportHelpers
 
                 If bIsRecordsetOpened Then
                     Err.Clear()
-                    If Err.Number = 0 Then
+                    If Err.Number = 0 AndAlso Not oRecordset.Eof Then
                         Description = oRecordset("Description").value.tostring
                         ' A Type value of "Y" means all users. Any other value, including an empty
                         ' string from a null field, gives False.
