@@ -19,6 +19,10 @@ Partial Module ReportHelpers
     ''' </summary>
     ''' <param name="lstOfEntries">Holds ApplyOnto types and its Permissions which need to modify</param>
     Public Sub AddRevokeReport(ByVal Managertask As String, ByVal pathlst As List(Of String), ByVal selectedAccountlist As List(Of String), ByVal permissions As List(Of String), ByVal ACEtype As List(Of String), ByVal Applyontotype As String, ByVal Reportname As String, ByVal selectedoptions As List(Of String), ByVal IsErrorFreeStatus As Boolean, ByVal ErrorDescription As List(Of String), ByVal OrphanedSIDs As List(Of String), ByVal strACEOption As String, ByVal lstOfEntries As Dictionary(Of List(Of String), List(Of String)))
+        Dim cnConnection As Object = Nothing
+        Dim blnOpenConnection As Boolean = False
+        Dim rsRecordSet As Object = Nothing
+        Dim blnOpenRecordSet As Boolean = False
         Try
             Dim lstApplyOnTo As New List(Of String)
             Dim dtReportName As Date = Date.Now
@@ -123,10 +127,6 @@ Partial Module ReportHelpers
                     status += strItem
                 Next
             End If
-            Dim cnConnection As Object = Nothing
-            Dim blnOpenConnection As Boolean = False
-            Dim rsRecordSet As Object = Nothing
-            Dim blnOpenRecordSet As Boolean = False
             ' Access and SQL Server use different table names (tblViewReport and
             ' ViewReporttblViewReport) and different open/close helpers. Every branch on
             ' BackEndDatabase in this method has to stay in step.
@@ -182,6 +182,7 @@ Partial Module ReportHelpers
             ' and text. No failure reaches the caller, so a report that was not written goes
             ' unnoticed.
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "AddRevokeReport")
+            CloseReportObjects(cnConnection, rsRecordSet, blnOpenConnection, blnOpenRecordSet)
         End Try
     End Sub
 
@@ -304,6 +305,7 @@ Partial Module ReportHelpers
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "GetReportDetailsforApplyCAP")
+            CloseReportObjects(cnCAPReports, rsCAPReports, blnOpenConnection, blnOpenRecordSets)
         End Try
     End Sub
 
@@ -358,6 +360,7 @@ Partial Module ReportHelpers
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "GetReportDetailsforRevokeCAP")
+            CloseReportObjects(cnCAPReports, rsCAPReports, blnOpenConnection, blnOpenRecordSets)
         End Try
     End Sub
 End Module
