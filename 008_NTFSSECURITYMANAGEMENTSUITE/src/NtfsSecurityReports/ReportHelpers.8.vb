@@ -27,6 +27,9 @@ Partial Module ReportHelpers
 
 Err_Zap:
         DeleteTableRows = False
+        On Error GoTo -1
+        On Error Resume Next
+        Call CloseConnection(lobj_Conn)
     End Function
 
 
@@ -78,9 +81,16 @@ Err_Zap:
 
             For j = 0 To UBound(arr) 'start loop
 
-                ' The manager name is the category name minus its last character, so "SystemInfos"
-                ' asks for "SystemInfo". A category name must have at least one character.
-                objTemp = CreateObjectForARKManager(arr(j).Substring(0, Len(arr(j)) - 1))
+                ' Apart from the two names mapped below, the manager name is the category name
+                ' minus its last character, so "SystemInfos" asks for "SystemInfo". A category name
+                ' must have at least one character.
+                If arr(j) = "Users and Groups1" Then
+                    objTemp = CreateObjectForARKManager("User")
+                ElseIf arr(j) = "Shares and Resources" Then
+                    objTemp = CreateObjectForARKManager("Resource")
+                Else
+                    objTemp = CreateObjectForARKManager(arr(j).Substring(0, Len(arr(j)) - 1))
+                End If
                 lstrText = arr(j)
                 If arr(j) = "SystemInfos" Then
                     lstrText = "System Info"
@@ -105,7 +115,7 @@ Err_Zap:
                     ' Find searches the whole tree and takes the first match, so the children go
                     ' under the first node whose key equals this category name.
                     .Nodes.Find(arr(j), True)(0).Nodes.Add(kChildKey, arrCategories(i))
-                    .Nodes.Item(kChildKey).ImageKey = "unchecked"
+                    .Nodes.Find(kChildKey, True)(0).ImageKey = "unchecked"
 
                 Next
                 objTemp = Nothing
@@ -157,7 +167,7 @@ Err_Load:
                 End If
 
                 'add the parent nodes at starting
-                RootNode.Nodes.Add(arr(j), lstrText)
+                RootNode.Nodes.Add(arr(j), lstrText, "unchecked")
                 ' The data handler must carry the category name before Categories is read from the
                 ' manager object.
                 objDH.gstr_resource = arr(j)
