@@ -7,13 +7,14 @@ Partial Module ReportHelpers
     ''' iTaskConnPath, table by table. The ByRef arguments are only read here.
     ''' </summary>
     Private Sub MoveSettingsInfoForManagerTask(ByRef iMode As String, ByRef iConnPath As String, ByRef iTaskConnPath As String, Optional ByVal iTaskName As String = "", Optional ByVal isModifyTask As Boolean = False, Optional ByVal isManagerTask As Boolean = False)
-        ' Any runtime error jumps to Errhand, which logs it and then resumes at the shared
-        ' cleanup. Tables not yet copied at that point stay empty in the target.
+        ' Any runtime error jumps to Errhand, which logs it, rolls back what was already deleted or
+        ' inserted in the target and then resumes at the shared cleanup.
         On Error GoTo Errhand
 
         'Variables Declaration
         Dim rs, rs1 As Object
         Dim conn, ConnTask As Object
+        Dim inTrans As Boolean = False
 
         conn = Nothing
         ConnTask = Nothing
@@ -28,6 +29,8 @@ Partial Module ReportHelpers
 
         If OpenConnection(conn, iConnPath) Then
             If OpenConnection(ConnTask, iTaskConnPath) Then
+                ConnTask.BeginTrans()
+                inTrans = True
 
                 Dim myTempManagerFilterAppliedAccounts As String = "tblManagerAccountsList"
                 Dim myRecManagerSharedFolderList As String = "tblManagerSharedFoldersList"
@@ -268,6 +271,8 @@ Partial Module ReportHelpers
                 End If
                 ' The target connection is closed here only when both connections opened. The
                 ' cleanup below covers every other path.
+                ConnTask.CommitTrans()
+                inTrans = False
                 CloseConnection(ConnTask)
 
             End If
@@ -296,6 +301,10 @@ Errhand:
         ' The log entry is written under the name "MoveSettingsInfoOfPermissionsForManagerTask",
         ' not this method's name. Search the log for that text.
         mGlob.WriteToLog(Err.Number, Err.Description, "mGlob", "MoveSettingsInfoOfPermissionsForManagerTask")
+        If inTrans Then
+            inTrans = False
+            ConnTask.RollbackTrans()
+        End If
         ' Resume Err clears the error state and sends control to the cleanup. The sub then exits
         ' without raising anything to the caller.
         Resume Err
