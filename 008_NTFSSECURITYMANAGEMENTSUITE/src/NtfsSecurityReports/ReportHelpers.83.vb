@@ -13,8 +13,8 @@ Partial Module ReportHelpers
     ''' insert. Errors are logged, not raised, so callers get no signal of failure.
     ''' </summary>
     Private Sub WriteRevokeTaskRecords(ByRef SourceType As String, ByRef applicationpath As String, ByRef TaskApplicationPath As String, Optional ByVal TaskName As String = "", Optional ByVal isOrphaned As Boolean = False, Optional ByVal HandleSuffix As Boolean = False)
-        ' Any failure skips every table not yet copied, but rows already deleted or inserted stay
-        ' as they are.
+        ' Any failure skips every table not yet copied, and rows already deleted or inserted in
+        ' the task database are rolled back.
         On Error GoTo ErrorIn
 
         ' Late-bound ADO objects: members such as EOF, Execute and AddNew are resolved at run
@@ -30,6 +30,7 @@ Partial Module ReportHelpers
         rstTemp = CreateObject("ADODB.Recordset")
 
         Dim svrName As String
+        Dim inTrans As Boolean = False
         Dim OptionsTbl, OrphanedSIDsTbl, AccountsTbl, SharedFoldersTbl, PermissionsTbl, AceTypesTbl, FolderSearchTbl, FolderLevelsTbl, HostTbl, ReplaceAceTypesTbl, ApplyOntoTbl, SelectedEntriesTbl As String
         Dim TaskOptionsTbl, TaskOrphanedSIDsTbl, TaskAccountsTbl, TaskSharedFoldersTbl, TaskPermissionsTbl, TaskAceTypesTbl, TaskFolderSearchTbl, TaskFolderLevelsTbl, TaskHostTbl, TaskReplaceAceTypesTbl, TaskApplyOntoTbl, TaskSelectedEntriesTbl As String
         Dim OptionsQry, OrphanedSIDsQry, AccountsQry, SharedFoldersQry, PermissionsQry, AceTypesQry, FolderSearchQry, FolderLevelsQry, HostQry, ReplaceAceTypesQry, ApplyOntoQry, SelectedEntriesQry As String
@@ -39,6 +40,8 @@ Partial Module ReportHelpers
         ' nothing changes.
         If OpenConnection(conntemp, applicationpath) Then
             If OpenConnection(tempconntsk, TaskApplicationPath) Then
+                tempconntsk.BeginTrans()
+                inTrans = True
 
                 ' The task database uses the same table names as the source. A rename on either
                 ' side must be made in both databases.
@@ -390,6 +393,8 @@ Partial Module ReportHelpers
                 End If
                 ' The task connection is closed before the source connection, whose rows have all
                 ' been read by this point.
+                tempconntsk.CommitTrans()
+                inTrans = False
                 CloseConnection(tempconntsk)
             End If
             CloseConnection(conntemp)
@@ -408,6 +413,10 @@ ErrorIn:
         ' Log entries for this routine carry the label MoveSettingsInfoOfPermissionsForRevokeTask,
         ' not the Sub's own name, so that is the string to search for.
         NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "mGlob", "MoveSettingsInfoOfPermissionsForRevokeTask")
+        If inTrans Then
+            inTrans = False
+            tempconntsk.RollbackTrans()
+        End If
         ' Resume clears the pending error and continues at the cleanup, so no error reaches the
         ' caller.
         Resume ErrHandler
