@@ -115,6 +115,16 @@ Partial Friend Module ReportHelpers
             ' log error
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "SaveAccountsListForScanProfileGrant")
 
+        Finally
+
+            If ADConnectionManager.BackEndDatabase = 0 Then
+                CloseRecordset(objRecordSet)
+                CloseConnection(objDBConnection)
+            Else
+                CloseRecordsetEx(objRecordSet)
+                CloseDBConnectionEx(objDBConnection)
+            End If
+
         End Try
 
     End Sub
@@ -128,6 +138,7 @@ Partial Friend Module ReportHelpers
         Dim blnConnected As Boolean = False
         Dim blnRecordSet As Boolean = False
 
+        Try
         ' clean manager accounts table
         If ADConnectionManager.BackEndDatabase = 0 Then
 
@@ -199,6 +210,7 @@ Partial Friend Module ReportHelpers
 
         End If
 
+        Finally
         If ADConnectionManager.BackEndDatabase = 0 Then
             CloseRecordset(objRecordSet)
         Else
@@ -210,6 +222,7 @@ Partial Friend Module ReportHelpers
         Else
             CloseDBConnectionEx(objDBConnection)
         End If
+        End Try
 
     End Sub
 
@@ -454,7 +467,7 @@ Partial Friend Module ReportHelpers
 
                         ' read folder paths while recordset not at end
                         Do While Not objRecordSet.Eof
-                            If IsDBNull(objRecordSet("Folder Path").value.ToString) = False Then
+                            If IsDBNull(objRecordSet("Folder Path").value) = False Then
                                 lstItems.Add(objRecordSet("Folder Path").value.ToString)
                             End If
                             objRecordSet.Movenext()
