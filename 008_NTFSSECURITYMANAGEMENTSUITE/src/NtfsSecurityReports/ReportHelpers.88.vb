@@ -57,7 +57,7 @@ Partial Module ReportHelpers
 
                             resName = mrec("Name").value.ToString()
 
-                            If IsDBNull(resName) = False Then
+                            If IsDBNull(mrec("Name").value) = False Then
 
                                 If Not lstItem.Contains(resName) Then
                                     lstItem.Add(resName)
@@ -142,6 +142,7 @@ Partial Module ReportHelpers
 
                     If Err.Number = 0 Then
 
+                        Try
                         Do While Not mrec.Eof
                             ' Only "Y" gives True. Any other stored value gives False.
                             mode = IIf(mrec("Mode").Value = "Y", True, False)
@@ -151,6 +152,9 @@ Partial Module ReportHelpers
                             mrec.Movenext()
 
                         Loop
+                        Catch exRead As Exception
+                            mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "GetManagerGrantApplyontoOptionSchedule")
+                        End Try
 
                     End If
 
@@ -220,6 +224,7 @@ Partial Module ReportHelpers
 
                     If Err.Number = 0 Then
 
+                        Try
                         Do While Not mrec.Eof
                             ResetAllExplicitAccount = IIf(mrec("ResetAllAccountMode").Value = "Y", True, False)
                             RemoveExplicit = IIf(mrec("RemoveExplicitAccount").Value = "Y", True, False)
@@ -232,6 +237,9 @@ Partial Module ReportHelpers
                             mrec.Movenext()
 
                         Loop
+                        Catch exRead As Exception
+                            mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "GetManagerGrantApplyRulesSchedule")
+                        End Try
 
                     End If
 
@@ -307,19 +315,19 @@ Partial Module ReportHelpers
 
                         Do While Not mrec.Eof
                             exp = mrec("Export").value.ToString()
-                            If IsDBNull(exp) = False Then
+                            If IsDBNull(mrec("Export").value) = False Then
                                 Export = exp
                             End If
 
                             ' These column names contain a space, so they must be looked up
                             ' exactly as written.
                             expFormat = mrec("Export Format").value.ToString()
-                            If IsDBNull(expFormat) = False Then
+                            If IsDBNull(mrec("Export Format").value) = False Then
                                 ExportFormat = expFormat
                             End If
 
                             expPath = mrec("Export Path").value.ToString()
-                            If IsDBNull(expPath) = False Then
+                            If IsDBNull(mrec("Export Path").value) = False Then
                                 ExportPath = expPath
                             End If
                             mrec.Movenext()
@@ -397,6 +405,7 @@ Partial Module ReportHelpers
 
                 If mflagData = True Then
 
+                    Try
                     Do While Not mrec.Eof
 
                         ' Accounts already listed are skipped, as is the "Same as parent" entry in
@@ -411,6 +420,9 @@ Partial Module ReportHelpers
                         mrec.MoveNext()
 
                     Loop
+                    Catch exRead As Exception
+                        mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "LoadAccountsListForGrantTaskScheduler")
+                    End Try
 
                     If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
