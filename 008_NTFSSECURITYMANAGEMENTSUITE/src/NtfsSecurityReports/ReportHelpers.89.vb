@@ -74,6 +74,7 @@ Partial Module ReportHelpers
             End If
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "LoadAccountsListForGrantTaskScheduler")
+            CloseReportObjects(conDB, rstTemp, FuncRes, blnOpenRecSet)
         End Try
     End Sub
 
@@ -249,6 +250,7 @@ Partial Module ReportHelpers
             End If
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "LoadApplyOntoForGrantTaskScheduler")
+            CloseReportObjects(conDB, rstTemp, FuncRes, blnOpenRecSet)
         End Try
     End Sub
 
@@ -373,6 +375,7 @@ Partial Module ReportHelpers
             End If
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "LoadSelectedEntriesForReplacePermTaskScheduler")
+            CloseReportObjects(conDB, rstTemp, FuncRes, blnOpenRecSet)
         End Try
     End Sub
 #End Region
