@@ -245,10 +245,15 @@ ErrHandler:
             Exit Sub
         End If
         If aObjRs.state = 1 Then
+            On Error Resume Next
             aObjRs.Close()
             If Err.Number Then
+                WriteToLog(Err.Number, Err.Description, "mGlob", "CloseRecordset")
+                On Error GoTo ErrHandler
                 aObjRs.CancelUpdate()
+                aObjRs.Close()
             End If
+            On Error GoTo ErrHandler
         End If
         ' Pass False to keep the object so it can be reopened, for example with a new query.
         If abSetNothing Then aObjRs = Nothing
