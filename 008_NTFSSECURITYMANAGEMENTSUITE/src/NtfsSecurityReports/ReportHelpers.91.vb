@@ -33,7 +33,7 @@ Partial Module ReportHelpers
                 End If
                 If IsOpen Then
                     While Not rsReportPermission.EOF
-                        If Not IsDBNull(rsReportPermission("Permissions").value.ToString) Then
+                        If Not IsDBNull(rsReportPermission("Permissions").value) Then
                             strPermissions = rsReportPermission("Permissions").value.ToString
                             ' Only a value not already in the list is added. Repeated rows, or
                             ' values the caller passed in, appear once.
@@ -43,26 +43,31 @@ Partial Module ReportHelpers
                         End If
                         rsReportPermission.MoveNext()
                     End While
-                    ' The recordset is closed only when it opened, using the close routine that
-                    ' matches the path that opened it.
-                    If ADConnectionManager.BackEndDatabase = 0 Then
-                        CloseRecordset(rsReportPermission, True)
-                    Else
-                        CloseRecordsetEx(rsReportPermission)
-                    End If
-                End If
-                ' The connection is closed whenever it opened, even if the recordset failed to
-                ' open.
-                If ADConnectionManager.BackEndDatabase = 0 Then
-                    CloseConnection(cnReportPermission)
-                Else
-                    CloseDBConnectionEx(cnReportPermission)
                 End If
             End If
         Catch ex As Exception
             ' Any error is logged and swallowed. The caller gets no exception, and its outputs may
             ' be unchanged or only partly filled.
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "LoadPermissionsforRevokeTaskScheduler")
+        Finally
+            ' The recordset is closed only when it opened, using the close routine that
+            ' matches the path that opened it.
+            If IsOpen Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    CloseRecordset(rsReportPermission, True)
+                Else
+                    CloseRecordsetEx(rsReportPermission)
+                End If
+            End If
+            ' The connection is closed whenever it opened, even if the recordset failed to
+            ' open.
+            If blnIsOKd Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    CloseConnection(cnReportPermission)
+                Else
+                    CloseDBConnectionEx(cnReportPermission)
+                End If
+            End If
         End Try
     End Sub
     ''' <summary>
@@ -158,15 +163,15 @@ Partial Module ReportHelpers
                     While Not rsReportPermission.EOF
                         ' Only the exact value "Y" gives True. Any other stored text, such as "N"
                         ' or "y", gives False.
-                        RemoveSelectedAccount = IIf(rsReportPermission("RevokeSelectedAccount").Value = "Y", True, False)
-                        RemoveAllAccount = IIf(rsReportPermission("RevokeAllAccount").Value = "Y", True, False)
-                        RemoveAllAccountoption = IIf(rsReportPermission("RevokeAllAccountsoption").Value = "Y", True, False)
-                        RemoveSelectedAccountoption = IIf(rsReportPermission("RevokeSelectedAccountsoption").Value = "Y", True, False)
-                        RemoveAllPermissions = IIf(rsReportPermission("RevokeAllPermissions").Value = "Y", True, False)
-                        RemoveSelectedPermissions = IIf(rsReportPermission("RevokeSelectedPermissions").Value = "Y", True, False)
-                        ExactPermisison = IIf(rsReportPermission("ExactPermissionMode").Value = "Y", True, False)
-                        RevokeOrphanedAccount = IIf(rsReportPermission("RevokeOrphanedAccount").Value = "Y", True, False)
-                        ReplacePermissions = IIf(rsReportPermission("ReplacePermissions").Value = "Y", True, False)
+                        RemoveSelectedAccount = IIf(rsReportPermission("RevokeSelectedAccount").Value.ToString = "Y", True, False)
+                        RemoveAllAccount = IIf(rsReportPermission("RevokeAllAccount").Value.ToString = "Y", True, False)
+                        RemoveAllAccountoption = IIf(rsReportPermission("RevokeAllAccountsoption").Value.ToString = "Y", True, False)
+                        RemoveSelectedAccountoption = IIf(rsReportPermission("RevokeSelectedAccountsoption").Value.ToString = "Y", True, False)
+                        RemoveAllPermissions = IIf(rsReportPermission("RevokeAllPermissions").Value.ToString = "Y", True, False)
+                        RemoveSelectedPermissions = IIf(rsReportPermission("RevokeSelectedPermissions").Value.ToString = "Y", True, False)
+                        ExactPermisison = IIf(rsReportPermission("ExactPermissionMode").Value.ToString = "Y", True, False)
+                        RevokeOrphanedAccount = IIf(rsReportPermission("RevokeOrphanedAccount").Value.ToString = "Y", True, False)
+                        ReplacePermissions = IIf(rsReportPermission("ReplacePermissions").Value.ToString = "Y", True, False)
                         rsReportPermission.MoveNext()
                     End While
                     If ADConnectionManager.BackEndDatabase = 0 Then
@@ -235,20 +240,25 @@ Partial Module ReportHelpers
                         RevokeSuffix = rsReportPermission("RevokeSuffix").Value
                         rsReportPermission.MoveNext()
                     End While
-                    If ADConnectionManager.BackEndDatabase = 0 Then
-                        CloseRecordset(rsReportPermission, True)
-                    Else
-                        CloseRecordsetEx(rsReportPermission)
-                    End If
                 End If
+            End If
+        Catch ex As Exception
+            mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "LoadRevokeFolderLevelsForTaskScheduler")
+        Finally
+            If IsOpen Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    CloseRecordset(rsReportPermission, True)
+                Else
+                    CloseRecordsetEx(rsReportPermission)
+                End If
+            End If
+            If blnIsOKd Then
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     CloseConnection(cnReportPermission)
                 Else
                     CloseDBConnectionEx(cnReportPermission)
                 End If
             End If
-        Catch ex As Exception
-            mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "LoadRevokeFolderLevelsForTaskScheduler")
         End Try
     End Sub
 End Module
