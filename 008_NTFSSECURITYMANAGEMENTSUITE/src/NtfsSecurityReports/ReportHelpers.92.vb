@@ -240,7 +240,7 @@ Partial Module ReportHelpers
                     If (Err.Number = 0) Then
                         Do While Not rsADO.Eof
                             APath = rsADO("Name").value.ToString()
-                            If (Not IsDBNull(APath)) Then
+                            If (Not IsDBNull(rsADO("Name").value)) Then
                                 lstItem = APath
                             End If
                             rsADO.Movenext()
