@@ -738,6 +738,7 @@ LoadErrHandler:
 
         Dim MousemovegraphcsName As Drawing.Graphics
         MousemovegraphcsName = flxHosts.CreateGraphics
+        MousemovegraphcsName.Dispose()
         flxHosts.Cursor = Cursors.Default
         With flxHosts
 
