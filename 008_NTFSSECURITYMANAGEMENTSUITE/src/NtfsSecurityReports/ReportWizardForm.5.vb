@@ -136,7 +136,7 @@ Partial Class ReportWizardForm
                         ' Reset per child so a previous sibling's tag cannot carry over.
                         strTempHeader = String.Empty
                         strTempHeader = SubNode.Tag
-                        If blnCollect = True Then
+                        If blnCollect = True AndAlso SubNode.ImageKey = "checked1" Then
                             If Not String.IsNullOrEmpty(strTempHeader) AndAlso strTempHeader.StartsWith("*$^&@") Then
                                 shrFolderinfo = New SharedFolderInfo
                                 shrFolderinfo.SharedFolderName = SubNode.Text
@@ -233,9 +233,9 @@ Partial Class ReportWizardForm
                         End If
                     End If
                 End If
-                ' Descendants are handled by SearchSharesSubNodes, so the rules of this variant
-                ' apply to top-level nodes only.
-                Call SearchSharesSubNodes(trnSharenode, blnIsCanelled, blnCollect)
+                ' Descendants are handled by SearchSharesSubNodes23, so the rules of this variant
+                ' apply at every level.
+                Call SearchSharesSubNodes23(trnSharenode, blnIsCanelled, blnCollect)
             Next
         Catch oExp As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmPowerExport", "CollectSelectedShares")
@@ -289,7 +289,7 @@ Partial Class ReportWizardForm
                     If Not SubNode Is Nothing Then
                         strTempHeader = String.Empty
                         strTempHeader = SubNode.Tag
-                        If blnCollect = True Then
+                        If blnCollect = True AndAlso SubNode.ImageKey = "checked1" Then
                             If Not String.IsNullOrEmpty(strTempHeader) AndAlso strTempHeader.StartsWith("*$^&@") Then
                                 shrFolderinfo = New SharedFolderInfo
                                 shrFolderinfo.SharedFolderName = SubNode.Text
@@ -320,9 +320,9 @@ Partial Class ReportWizardForm
                         End If
 
                     End If
-                    ' Recurses into SearchSharesSubNodes, so only PresentNode and its direct
-                    ' children follow the rules of this variant.
-                    Call SearchSharesSubNodes(SubNode, blnIsCancelled, blnCollect)
+                    ' Recurses into SearchSharesSubNodes23, so all descendants follow the rules
+                    ' of this variant.
+                    Call SearchSharesSubNodes23(SubNode, blnIsCancelled, blnCollect)
                 Next
             End If
         Catch oExp As Exception
