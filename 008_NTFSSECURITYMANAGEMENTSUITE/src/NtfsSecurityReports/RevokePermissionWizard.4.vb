@@ -46,6 +46,7 @@ Partial Friend Class RevokePermissionWizard
                     Me.DialogResult = System.Windows.Forms.DialogResult.Yes
                     _isClosing = True
                     Me.Close()
+                    Exit Sub
                 ElseIf ((cmdCancel.Text = "&Finish") And (IsblnSchedule = False)) Then
                     ' An empty report name means the search was never saved. It is added under
                     ' REPORT_ID with the unsaved placeholder name.
@@ -71,10 +72,11 @@ Partial Friend Class RevokePermissionWizard
                         _isClosing = True
                         Me.Close()
                     End If
+                    Exit Sub
 
-                    ' Me.Close does not leave this Sub. After the non-scheduled Finish paths,
-                    ' execution continues here, through EnableButtons and the frame switch, with
-                    ' the new frame number.
+                    ' Me.Close does not leave this Sub, so the non-scheduled Finish paths leave
+                    ' with Exit Sub above. The frame numbers below are not reached from those
+                    ' paths.
                     If (RevokeMode = 0) Then
                         _currentFrame = 5
                     ElseIf ((RevokeMode = 1) Or (RevokeMode = 2)) Then
@@ -130,7 +132,7 @@ Partial Friend Class RevokePermissionWizard
 
                     _isClosing = True
                     Me.Close()
-                    ' Unlike the other Finish paths, the scheduled path leaves here, so no frame
+                    ' Like the other Finish paths, the scheduled path leaves here, so no frame
                     ' switching runs after Close.
                     Exit Sub
                 End If
@@ -495,9 +497,11 @@ Partial Friend Class RevokePermissionWizard
     ''' </summary>
     Private Sub SaveSharedFolderList(ByRef lvwFolders As ListView, ByRef strReportID As String, ByRef colFolders As VB.Collection, ByRef strConnection As String)
 
-        ' Errors do not stop the method. Each failing statement is skipped and the next one runs,
-        ' so partly filled rows can be written.
+        ' Errors do not stop the method. Each failing statement is skipped and the next one runs;
+        ' a row with a failed write is cancelled and reported when the method ends.
         On Error Resume Next
+
+        Dim blnFailed As Boolean = False
 
         Dim intNode As Short
         Dim objConnection As Object = Nothing
@@ -535,6 +539,8 @@ Partial Friend Class RevokePermissionWizard
                         Dim strServerName As String = Mid(lvwFolders.Items(intNode).Text, 3, InStr(3, lvwFolders.Items(intNode).Text, "\", CompareMethod.Binary) - 3)
                         ' The domain is carried in the item's ImageKey.
                         Dim strDomain As String = lvwFolders.Items(intNode).ImageKey
+                        ' A passed-over Mid error is no failed write.
+                        Err.Clear()
                         objRecordset("ServerName") = strServerName
                         objRecordset("Folder Path") = lvwFolders.Items(intNode).Text
                         objRecordset("Include subFolders") = objFolderInfo.IncludeSubFolders
@@ -542,6 +548,10 @@ Partial Friend Class RevokePermissionWizard
                         objRecordset("ReportID") = strReportID
                         objRecordset("DomainName") = strDomain
                         objRecordset.Update()
+                        If Err.Number <> 0 Then
+                            blnFailed = True
+                            objRecordset.CancelUpdate()
+                        End If
                     End If
                 Next intNode
 
@@ -552,6 +562,11 @@ Partial Friend Class RevokePermissionWizard
 
             CloseConnection(objConnection)
 
+        End If
+
+        On Error GoTo 0
+        If blnFailed Then
+            Throw New ApplicationException("The shared folder list for report " & strReportID & " was not saved completely.")
         End If
 
     End Sub
