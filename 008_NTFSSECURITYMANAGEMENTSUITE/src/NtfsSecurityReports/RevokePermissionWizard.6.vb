@@ -55,6 +55,7 @@ Namespace NtfsSecurityReports
                         Else
                             ReportHelpers.CloseRecordsetEx(recordset)
                         End If
+                        isRecordsetOpen = False
                     End If
                     ' Each back end must be closed with the helper matching how it was opened.
                     If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
@@ -62,12 +63,27 @@ Namespace NtfsSecurityReports
                     Else
                         ReportHelpers.CloseDBConnectionEx(connection)
                     End If
+                    isConnected = False
                     ' The host input option is recorded whenever the connection opened, even if
                     ' the recordset did not open and no host row was written.
                     ReportHelpers.SavePermissionReportHostInputOption(reportName, NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork, vbNullString, vbNullString, 0, True, taskName)
                 End If
             Catch ex As Exception
                 Call NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "AddServersForPermissionsReportsInDBInteractive")
+                If isRecordsetOpen Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                        ReportHelpers.CloseRecordset(recordset, True)
+                    Else
+                        ReportHelpers.CloseRecordsetEx(recordset)
+                    End If
+                End If
+                If isConnected Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                        ReportHelpers.CloseConnection(connection)
+                    Else
+                        ReportHelpers.CloseDBConnectionEx(connection)
+                    End If
+                End If
             End Try
         End Sub
 
@@ -179,6 +195,7 @@ Namespace NtfsSecurityReports
                 isConnected = ReportHelpers.OpenDBConnectionEx(connection, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")) 'Open the Database for Permission Manager
             End If
             If isConnected Then
+                Try
                 Dim taskValue As String
                 taskValue = taskName
                 Dim hostValue As String
@@ -206,6 +223,9 @@ Namespace NtfsSecurityReports
                         recordset("ProfileName") = profileName
                         recordset.Update()
                     Next
+                End If
+                Finally
+                If isRecordsetOpen Then
                     If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
                         ReportHelpers.CloseRecordset(recordset, True)
                     Else
@@ -217,6 +237,7 @@ Namespace NtfsSecurityReports
                 Else
                     ReportHelpers.CloseDBConnectionEx(connection)
                 End If
+                End Try
             End If
         End Sub
 
@@ -394,12 +415,10 @@ Namespace NtfsSecurityReports
                         End If
                     End If
 
-                    If SearchKey = 0 Then 'Domain Controller
+                    If SearchKey = 1 Then
                         ' This must stay after the key 1 branch above, because it reads
                         ' ListOfComputers as that branch filled it. With the placeholder profile
                         ' the list is still empty when passed here.
-                        Call ScanActiveDirectoryForSecurityPrincipals(strDCQuery, TargetGrid, strSearchDC, CStr(IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))), IsUser, IsLocalGroup, isGlobalGroup)
-                    ElseIf SearchKey = 1 Then
                         Call BuildAccountTypeFilter(TargetGrid, ListOfComputers, CStr(IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))), IsUser, IsLocalGroup, isGlobalGroup)
                     End If
                 Next
