@@ -130,10 +130,11 @@ Partial Friend Class RevokePermissionWizard
         Try
             If (TargetGrid.Rows.Count > 0) Then
                 If (TargetGrid.SelectedRows.Count > 0) Then
-                    ' This only adjusts the selection. With nothing selected, the last row becomes
-                    ' selected.
+                    ' Selected rows are removed and the row now at the same index is selected. With
+                    ' nothing selected, the last row becomes selected.
                     For Each vrData As DataGridViewRow In TargetGrid.SelectedRows
                         intCnt = vrData.Index
+                        TargetGrid.Rows.Remove(vrData)
                         If TargetGrid.Rows.Count > 0 Then
                             If TargetGrid.Rows.Count > intCnt Then
                                 TargetGrid.Rows(intCnt).Selected = True
@@ -228,6 +229,7 @@ Partial Friend Class RevokePermissionWizard
                 ' user list; any other tab selects the scan profiles tree.
                 CollectSelectedUsers(CType(IIf(objAccLoadDlg.FileServerTabs.SelectedIndex = 0, objAccLoadDlg.tvwUserListServers, objAccLoadDlg.ScanProfilesTree), TreeView), False, False)
             End If
+            objAccLoadDlg.Dispose()
             objAccLoadDlg = Nothing
             ' Runs whether the dialog returned OK or not.
             UpdateAccountControls()
