@@ -112,7 +112,7 @@ Partial Friend Class RevokePermissionWizard
             End If
             ' strTagValue is set only for checked, non-server nodes, so unchecked nodes never
             ' reach the grid.
-            If Not blnIsCancelled And Not String.IsNullOrEmpty(strTagValue) And strTagValue.StartsWith("*$^&@") Then
+            If Not blnIsCancelled AndAlso Not String.IsNullOrEmpty(strTagValue) AndAlso strTagValue.StartsWith("*$^&@") Then
                 ' Same ancestor rule as in CollectSelectedShares: with a WKC, DC or SERVER
                 ' grandparent the name comes from the great-grandparent, otherwise from the
                 ' grandparent.
