@@ -304,6 +304,8 @@ Friend Class SavedFilter2
         Catch exp As Exception
             mGlob.WriteToLog(Err.Number, exp.Message, MODULE_NAME, "CreateMDBSaveFilterTables")
             CreateMDBSaveFilterTables = False
+        Finally
+            If objADOMDBConnection IsNot Nothing AndAlso objADOMDBConnection.State <> 0 Then objADOMDBConnection.Close()
         End Try
 
     End Function
@@ -348,6 +350,10 @@ Friend Class SavedFilter2
                     SaveFilterDetailsinDB(strFilterName, strFieldList, objFilterConditionsListBox, ReportID)
                 End If
 
+                If Mode = FilterMode.SavedFilterModeEdit Then
+                    SaveFilterDetailsinDB(strFilterName, strFieldList, objFilterConditionsListBox, ReportID)
+                End If
+
                 blnSuccess = True
             Else
                 'open SQLConnection and check for the existence of Saved Filter tables
@@ -384,6 +390,9 @@ Friend Class SavedFilter2
             mGlob.WriteToLog(Err.Number, exp.Message, MODULE_NAME, "SaveFilter")
         Finally
             SaveFilter = blnSuccess
+            If sqlCon IsNot Nothing Then
+                CloseSQLConnection(sqlCon, False)
+            End If
         End Try
 
     End Function
@@ -428,6 +437,9 @@ Friend Class SavedFilter2
             MessageBox.Show(exp.Message, "NTFS Change Auditor", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Finally
             blnFound = blnSuccess
+            If objOleDBConnection IsNot Nothing Then
+                CloseOLEDBConnection(objOleDBConnection)
+            End If
             strQuery = Nothing
             strWhereClause = Nothing
         End Try
@@ -537,6 +549,7 @@ Friend Class SavedFilter2
             End If
         Catch exp As Exception
             mGlob.WriteToLog(Err.Number, exp.Message, MODULE_NAME, "SaveFilterDetailsinDB")
+            Throw
         Finally
             If Not sqlConn Is Nothing Then
                 CloseSQLConnection(sqlConn, False)
@@ -545,6 +558,7 @@ Friend Class SavedFilter2
             'release memory used
 
             If objADOReturn IsNot Nothing Then
+                If objADOReturn.State <> 0 Then objADOReturn.Close()
                 objADOReturn = Nothing
             End If
 
@@ -617,6 +631,7 @@ Friend Class SavedFilter2
             'release memory used
 
             If objADOConnection IsNot Nothing Then
+                If objADOConnection.State <> 0 Then objADOConnection.Close()
                 objADOConnection = Nothing
             End If
 
@@ -1025,6 +1040,9 @@ ErrHandler:
             End If
 
             PrepareSavedFiltersList = blnSuccess
+            If oleConnection IsNot Nothing Then
+                CloseOLEDBConnection(oleConnection)
+            End If
             If sqlConn IsNot Nothing Then
                 CloseSQLConnection(sqlConn, False)
             End If
@@ -1419,7 +1437,7 @@ ErrHandler:
         strDateValue = dtDateValue.ToString("yyyyMMdd")
 
         If blnIncludeTimeInfo = True Then
-            strDateValue = dtDateValue.ToString("yyyyMMdd hh:mm")
+            strDateValue = dtDateValue.ToString("yyyyMMddHHmmss")
         End If
 
         ConvertDateToANSIDateString = strDateValue
