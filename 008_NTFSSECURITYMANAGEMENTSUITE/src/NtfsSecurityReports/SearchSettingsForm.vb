@@ -588,9 +588,8 @@ ErrHandler:
                     Next
                 End If
                 ' vntAccList is filled only when SelectSPAcc is "Y" and is otherwise still empty
-                ' here. With AccessType "Y" and SelectSPAcc not "Y", the all-principals line is
-                ' written both above and here.
-                If vntAccList.Count <= 0 Then
+                ' here. With AccessType "Y" the all-principals line was already written above.
+                If AccessType <> "Y" And vntAccList.Count <= 0 Then
 
                     'But all security principals
                     ReportHelpers.MakeNormal(Space(1) & "All security principals assigned to the ACE list" & vbNewLine, SummaryTextBox)
@@ -804,15 +803,19 @@ ErrHandler:
                         ' Only the first matching row is read. With no row for the task, reading a
                         ' field throws and the Catch logs it. Every output then keeps the value
                         ' the caller passed in, which is String.Empty from LoadSearchSummary.
-                        AllAccount = rsLocal("All Account").value.ToString
-                        AccountType = rsLocal("Account Type").value.ToString
-                        SelectAccount = rsLocal("Select Account").value.ToString
-                        onlyUsers = rsLocal("User Account").value.ToString
-                        onlyGroup = rsLocal("Group Account").value.ToString
-                        ExactAccount = rsLocal("ExactAccount").value.ToString
-                        NotExactAccount = rsLocal("NotExactAccount").value.ToString
-                        ShowExactAccount = rsLocal("ShowExactAccount").value.ToString
-                        ReportID = rsLocal("ReportID").value.ToString
+                        Try
+                            AllAccount = rsLocal("All Account").value.ToString
+                            AccountType = rsLocal("Account Type").value.ToString
+                            SelectAccount = rsLocal("Select Account").value.ToString
+                            onlyUsers = rsLocal("User Account").value.ToString
+                            onlyGroup = rsLocal("Group Account").value.ToString
+                            ExactAccount = rsLocal("ExactAccount").value.ToString
+                            NotExactAccount = rsLocal("NotExactAccount").value.ToString
+                            ShowExactAccount = rsLocal("ShowExactAccount").value.ToString
+                            ReportID = rsLocal("ReportID").value.ToString
+                        Catch exRead As Exception
+                            NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, cstrModuleName, "GetSelectedExactAccountlist")
+                        End Try
                     End If
                     If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(rsLocal, True)
