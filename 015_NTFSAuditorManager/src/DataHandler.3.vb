@@ -121,7 +121,8 @@ Partial Public Class DataHandler
                     End If
 
                     ' Every branch closes the connection itself before Exit Sub, because nothing
-                    ' after the If chain closes it. A new branch must end the same way.
+                    ' after the If chain closes it on the normal path. A new branch must end the
+                    ' same way.
                     OTable.Close() : OTable = Nothing
                     Exit Sub
                 ElseIf strModuleName = "TempScheduleInfo" Then
@@ -1372,7 +1373,7 @@ Partial Public Class DataHandler
                     End If
 
                     ' This is the last step of the general branch. The connection is released here
-                    ' on the normal path only.
+                    ' on the normal path, and by the Catch below after a failure.
                     OTable.Close() : OTable = Nothing
                 End If
             End If
@@ -1384,6 +1385,13 @@ Partial Public Class DataHandler
             ' before the failing statement and lacks every step after it. Those later steps are
             ' tried again on the next open, because each one first checks what is already there.
             WriteToLog(VB.Err.Number(), VB.Err.Description, MODULE_NAME, "CheckNewTables")
+            If OTable IsNot Nothing Then
+                Try
+                    OTable.Close()
+                Catch
+                End Try
+                OTable = Nothing
+            End If
         End Try
     End Sub
 
