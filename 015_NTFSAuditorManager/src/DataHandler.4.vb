@@ -136,6 +136,15 @@ Partial Public Class DataHandler
             ' In a VB Catch block, the Err object reflects the caught exception, so its number and
             ' description are what reach the log.
             mGlob.WriteToLog(Err.Number, Err.Description, "DataHandler", "UpdateNewPrimaryKeys")
+            ' Close whatever is still open, so the archive connection is not left behind.
+            Try
+                If Rs IsNot Nothing AndAlso Rs.State <> 0 Then Rs.Close()
+            Catch
+            End Try
+            Try
+                If MyConnection IsNot Nothing AndAlso MyConnection.State <> 0 Then MyConnection.Close()
+            Catch
+            End Try
         Finally
             ' These lines only drop the local references to the COM objects.
             If MyConnection IsNot Nothing Then
