@@ -61,7 +61,7 @@ Partial Public Class DataHandler
                             ' Remembers the first printer value while the name is still empty. The
                             ' default entries below reuse it, and they get an empty printer when
                             ' no rows were migrated.
-                            If ISEmpty(sPrinterName) Then sPrinterName = oSrcRecordSet("Printer").value
+                            If ISEmpty(sPrinterName) AndAlso Not IsDBNull(oSrcRecordSet("Printer").value) Then sPrinterName = oSrcRecordSet("Printer").value
 
                             oSrcRecordSet.MoveNext()
 
@@ -85,6 +85,7 @@ Partial Public Class DataHandler
                     ' Reuses the recordset object from the first pass. Cursor type 0 is
                     ' forward-only and lock type 2 is pessimistic, so each AddNew and Update
                     ' writes through this connection.
+                    If oDestRecordSet Is Nothing Then oDestRecordSet = CreateObject("ADODB.Recordset")
                     oDestRecordSet.Open("Select * from " & sReportsTable & " where 1=2", oADConn, 0, 2)
 
                     If oDestRecordSet.State Then
@@ -126,6 +127,13 @@ Partial Public Class DataHandler
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "MoveScheduledReportsToNewTableSQL")
 
         Finally
+
+            If oSrcRecordSet IsNot Nothing AndAlso oSrcRecordSet.State Then oSrcRecordSet.Close()
+            If oDestRecordSet IsNot Nothing AndAlso oDestRecordSet.State Then
+                If oDestRecordSet.EditMode <> 0 Then oDestRecordSet.CancelUpdate()
+                oDestRecordSet.Close()
+            End If
+            If oADConn IsNot Nothing AndAlso oADConn.State Then oADConn.Close()
 
             oSrcRecordSet = Nothing
             oDestRecordSet = Nothing
