@@ -704,6 +704,10 @@ Partial Public Class DataHandler
 
             ' The normal-path close for ConSchd. The Catch block makes the same call.
             mGlob.CloseDBConnectionEx(ConSchd)
+            If res IsNot Nothing Then
+                mGlob.CloseDBConnectionEx(res)
+                res = Nothing
+            End If
         Catch ex As Exception
             ' Any failing statement lands here, so the tables after it in the branch are not
             ' created on this call. The next call picks up from the first missing table, because
@@ -711,6 +715,10 @@ Partial Public Class DataHandler
             ' are filled from the caught exception.
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "CheckScheduleSQLDB")
             mGlob.CloseDBConnectionEx(ConSchd)
+            If res IsNot Nothing Then
+                mGlob.CloseDBConnectionEx(res)
+                res = Nothing
+            End If
         End Try
     End Function
 #End Region
