@@ -69,6 +69,8 @@ Partial Public Class DataHandler
                                 Exit Function
                             End If
                     End Select
+                    AObj_DB.Close()
+                    AObj_DB = Nothing
                 End If
         End Select
 
