@@ -31,7 +31,7 @@ Private Sub HandleDomainNodeSelect(ByVal sender As Object, ByVal e As System.Win
 		If lFromNode.Checked AndAlso (lFromNode.Checked = True Or lFromNode.Checked = False) Then
 			' Must be cleared, or ToggleNodeCheck would ignore the call below.
 			_isLoading = False
-			lFromNode.Checked = IIf(lFromNode.Checked = True, False, True)
+			lFromNode.Checked = True
 			ToggleNodeCheck(tvwEnterprise, New System.Windows.Forms.TreeNodeMouseClickEventArgs(lFromNode, System.Windows.Forms.MouseButtons.None, 0, 0, 0))
 		End If
 	End If
