@@ -363,9 +363,10 @@ Partial Friend Class frmEnterpriseWithShares
             Dim HostInputOption As NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum = NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork
             Dim eReportFilterByOption As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum = Nothing
 
-            ' sFolderName still holds the name of the last report node from the loop, and is empty
-            ' when reportTree has no nodes, so only that one report's input option is saved.
-            ReportHelpers.SaveReportHostInputOption(sFolderName, sHostListFileName, bEnumType, HostInputOption, sSummaryTitle, eReportFilterByOption)
+            ' The input option is saved for every report node in reportTree.
+            For x = 0 To reportTree.Nodes.Count - 1
+                ReportHelpers.SaveReportHostInputOption(reportTree.Nodes(x).name, sHostListFileName, bEnumType, HostInputOption, sSummaryTitle, eReportFilterByOption)
+            Next
         End If
 
 
