@@ -83,7 +83,8 @@ Partial Friend Class frmEnterpriseWithShares
                     ' three levels below a node whose text is "Domains". The path is grandparent
                     ' text, a backslash, then the node text, e.g. "CORP" and "FS01" give
                     ' "CORP\FS01".
-                    If (blnNotEnumerateShare = False) Or (oCurrentNode.Parent.Parent.Parent.Text = "Domains") Then
+                    blnEnumServer = (blnNotEnumerateShare = False) OrElse (oCurrentNode.Parent.Parent.Parent.Text = "Domains")
+                    If blnEnumServer Then
                         My.Forms.MainForm.msg.Text = "Searching shares inWorkstations '" & oCurrentNode.Text & "' ..."
                         ProcessManualUserServerInput(oCurrentNode.Parent.Parent.Text & "\" & oCurrentNode.Text, True, oCurrentNode, False)
                         ' DoEvents lets the status text repaint before it is cleared.
@@ -256,6 +257,7 @@ Partial Friend Class frmEnterpriseWithShares
                     ADConnectionManager.LoadExistingConnection(.PermissionsGrid)
                 End With
             End If
+            objConnection.Dispose()
             ReportHelpers.FillTreeWithDomainsEXWithSeperator(tvwEnterprise, False, False, "unchecked", False)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmEnterpriseWithShare", "btnAddDomains_Click")
