@@ -76,7 +76,7 @@ Partial Friend Class frmEnterpriseWithShares
                 ' A "#SHARE#" placeholder as first child marks a server whose shares were never
                 ' listed. The placeholders are removed before listing, so later clicks skip this
                 ' block and shares are fetched only once.
-                If oCurrentNode.Tag = "server" And oCurrentNode.FirstNode.Tag = "#SHARE#" Then
+                If oCurrentNode.Tag = "server" AndAlso oCurrentNode.FirstNode IsNot Nothing AndAlso oCurrentNode.FirstNode.Tag = "#SHARE#" Then
                     If oCurrentNode.Nodes.ContainsKey("#SHARE#") Then oCurrentNode.Nodes.Item("#SHARE#").Remove()
                     If oCurrentNode.Nodes.ContainsKey("#USER_NAME#") Then oCurrentNode.Nodes.Item("#USER_NAME#").Remove()
                     ' Shares are listed even when blnNotEnumerateShare is set if the server sits
@@ -111,7 +111,7 @@ Partial Friend Class frmEnterpriseWithShares
                 End If
                 ' A scan-profile server uses its direct parent for the path, not the grandparent,
                 ' and passes True as the last argument.
-                If oCurrentNode.Tag = "scanserver" And oCurrentNode.FirstNode.Tag = "#USER_NAME#" Then
+                If oCurrentNode.Tag = "scanserver" AndAlso oCurrentNode.FirstNode IsNot Nothing AndAlso oCurrentNode.FirstNode.Tag = "#USER_NAME#" Then
                     If oCurrentNode.Nodes.ContainsKey("#SHARE#") Then oCurrentNode.Nodes.Item("#SHARE#").Remove()
                     If oCurrentNode.Nodes.ContainsKey("#USER_NAME#") Then oCurrentNode.Nodes.Item("#USER_NAME#").Remove()
                     If blnNotEnumerateShare = False Then
