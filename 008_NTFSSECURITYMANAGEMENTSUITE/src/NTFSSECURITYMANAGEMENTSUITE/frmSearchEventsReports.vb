@@ -364,21 +364,20 @@ NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("ChangeAuditor.dat", True)
             If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 If ReportHelpers.OpenOLEDBConnection(objMDBConnection, Me.m_strReportPath) = True Then
                     If strEventId = "5140" OrElse strEventId = "5142" OrElse strEventId = "5144" OrElse strEventId = "5143" Then
-                        ' Access compares against a #...# literal in 12-hour form with an AM/PM
-                        ' marker. A time of 14:05:09 is written as 02:05:09 PM. The marker comes
-                        ' from the current culture, because no culture is passed to ToString.
+                        ' Access compares against a #...# literal in 24-hour form, written with
+                        ' the invariant culture. A time of 14:05:09 is written as 14:05:09.
                         strqry = "SELECT * FROM [" & strReportName & "] WHERE  [Domain Name]=" & _
                             NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sDomainName) & " AND [Host Name]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sHostName) & _
-                            " AND [Event ID]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEventId) & " AND [Change made on] =" & "#" & dtTime.ToString("yyyy-MM-dd hh:mm:ss tt") & "#"
+                            " AND [Event ID]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEventId) & " AND [Change made on] =" & "#" & dtTime.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture) & "#"
                     Else
                         If strEventId = "4670" Then
                             strqry = "SELECT * FROM [" & strReportName & "] WHERE  [Domain Name]=" & _
                                 NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sDomainName) & " AND [Host Name]=" & _
-                                NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sHostName) & " AND [Event ID]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEventId) & " AND [Change made on] =" & "#" & dtTime.ToString("yyyy-MM-dd hh:mm:ss tt") & "#"
+                                NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sHostName) & " AND [Event ID]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEventId) & " AND [Change made on] =" & "#" & dtTime.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture) & "#"
                         ElseIf strEventId = "4663" Then
                             strqry = "SELECT * FROM [" & strReportName & "] WHERE  [Domain Name]=" & _
 NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sDomainName) & " AND [Host Name]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sHostName) & _
-" AND [Event ID]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEventId) & " AND [Change made on] =" & "#" & dtTime.ToString("yyyy-MM-dd hh:mm:ss tt") & "#"
+" AND [Event ID]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEventId) & " AND [Change made on] =" & "#" & dtTime.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture) & "#"
                         End If
 
                     End If
