@@ -74,6 +74,35 @@ Public Class ChangeAuditorJobsTests
     End Sub
 
     <Fact>
+    Public Sub EventDetailsOfAnAfternoonEventAreFoundWhereTheCultureHasNoAMPMDesignators()
+        Dim objConnection As Object = AddShareEvents(NewListenerDatabase(), {"HOST1|alice|5140|12/01/2026"})
+        objConnection.Execute("UPDATE [NTFS_Listener_Share_Events] SET [Change made on] = #12/01/2026 14:00:00#", , 128)
+        objConnection.Close()
+
+        ' HOST1's Access Share report; then its event chosen in the grid on a machine whose culture
+        ' has no AM/PM designators.
+        Dim objSelection As New EventsReportSelectionInfo With {.EventID = "5140", .SearchEntireDB = True, .FromDate = "11/30/2026", .ToDate = "12/01/2026"}
+        objSelection.HostShareSettings.Add(New NTFSChangeAuditorDataCom.HostShareSettings With {.HostName = "HOST1", .DomainName = "DOMAIN1", .ShareList = "\\HOST1"})
+        Dim objReportType As Object = [Enum].ToObject(mShell.GetType("NtfsSecurityReports.ReportHelpers+AuditReportType"), 1)
+        Dim frmReport As Object = Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.EventsReportForm"), BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {"Share Activity Reports - (Shares Accessed)", objReportType}, Nothing)
+        Dim objCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            frmReport.EveReportSelectionInfo = objSelection
+            frmReport.Show()
+            frmReport.CollectData(False)
+            Dim objNoDesignators As Globalization.CultureInfo = CType(Globalization.CultureInfo.InvariantCulture.Clone(), Globalization.CultureInfo)
+            objNoDesignators.DateTimeFormat.AMDesignator = ""
+            objNoDesignators.DateTimeFormat.PMDesignator = ""
+            Threading.Thread.CurrentThread.CurrentCulture = objNoDesignators
+            frmReport.GetType().GetMethod("LoadEventLogsinGUI", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frmReport, {"DOMAIN1", "HOST1", "\\HOST1\Docs", "C:\Docs", "5140", "12/01/2026 14:00:00", objReportType})
+            Assert.Contains("User: alice", CType(frmReport.GetType().GetProperty("EventInfoText", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frmReport), RichTextBox).Text)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = objCulture
+            DisposeOpenForms(mShell)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub EventSearchMovesTheChosenHostsEventsOfTheDateRangeIntoTheReportTables()
         Dim strDatabase As String = NewListenerDatabase()
         Dim objConnection As Object = AddShareEvents(strDatabase, {"HOST1|alice|5140|12/01/2026", "HOST1|bob|5142|12/01/2026", "HOST1|carol|5143|12/01/2026", "HOST1|dave|5140|11/20/2026", "HOST2|alice|5140|12/01/2026"})
