@@ -290,6 +290,39 @@ Public Class CommonJobsTests
         Assert.StartsWith("Select  [Domain Names], [Trusted] From tblTrust", objDomain.Query)
     End Sub
 
+    <Fact>
+    Public Sub ColumnView_ReplacesEverySavedChoiceOfTheDomain()
+        Dim objHandler As Object = TrustsReport()
+        ' Two saved choices for hosts of the domain, both without [Trusted].
+        Dim objConn As Object = Nothing
+        Assert.True(mGlob.OpenConnection(objConn, objHandler.DbName("CustomView")))
+        For Each strHost As String In {"host1", "host2"}
+            objConn.Execute("INSERT INTO [tblCustomView] ([RLevel], [Domain Name], [Host Name], [STab], [SFields]) VALUES ('Domains', 'test.local', '" & strHost & "', 'Domains-Trust', '[Domain Names], [Trusting]')")
+        Next
+        objConn.Close()
+
+        ' The column view of the domain (no host): [Trusted] put back; then opened again.
+        Dim lstShown As New List(Of String)
+        For Each blnReadBack As Boolean In {False, True}
+            RunJob(Sub(frmMain)
+                       OpenReportWindow(frmMain)
+                       CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.CustomViewForm")), Form).ShowDialog(frmMain)
+                   End Sub, "CustomViewForm",
+                   Sub(frmView)
+                       Dim lstFields As CheckedListBox = Field(frmView, "LstFields")
+                       If blnReadBack Then
+                           lstShown.AddRange(lstFields.CheckedItems.Cast(Of String))
+                           frmView.Close()
+                       Else
+                           lstFields.SetItemChecked(lstFields.Items.IndexOf("Trusted"), True)
+                           Field(frmView, "CmdOk").PerformClick()
+                       End If
+                   End Sub, True)
+        Next
+
+        Assert.Equal({"Trusted", "Trusting"}, lstShown)
+    End Sub
+
     ''' <summary>A Power Export task (standard) of the program's own TaskSettings.</summary>
     Private Shared Function NewTask(ByVal strMode As String, ByVal strName As String) As Object
         Dim objTask As Object = Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.TaskSettings"))
