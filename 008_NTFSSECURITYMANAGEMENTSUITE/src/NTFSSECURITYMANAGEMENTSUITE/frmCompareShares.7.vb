@@ -89,9 +89,10 @@ Partial Public Class frmCompareShares
                     ReportHelpers.CloseDBConnectionEx(objConn)
                 End If
                 blnConnected = False
-                ' Runs once after the loop, so it receives only the last report name read. With an
-                ' empty report tree that name is String.Empty.
-                ReportHelpers.SaveReportHostInputOption(strReportName, vbNullString, True, NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork, vbNullString, vbNullString)
+                ' The input option is saved for every report node in the tree.
+                For intReport = 0 To objReportTree.Nodes.Count - 1
+                    ReportHelpers.SaveReportHostInputOption(objReportTree.Nodes(intReport).name, vbNullString, True, NTFSSecurityManagementSuiteCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork, vbNullString, vbNullString)
+                Next
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmEnterpriseWithShare", "AddHostsForPermissionsReportsInDB")
