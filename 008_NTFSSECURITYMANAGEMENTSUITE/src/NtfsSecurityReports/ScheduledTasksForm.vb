@@ -1424,6 +1424,7 @@ ErrHandler:
         Dim myGraphics As System.Drawing.Graphics
 
         myGraphics = flxSchDetails.CreateGraphics()
+        myGraphics.Dispose()
         ' The tooltip is cleared on every move. Errors in this handler are swallowed so hovering
         ' never raises.
         Me.ToolTip1.SetToolTip(flxSchDetails, String.Empty)
