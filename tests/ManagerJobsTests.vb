@@ -684,6 +684,30 @@ Public Class ManagerJobsTests
         Click(frmWizard, "cmdCancel")
     End Sub
 
+    <Fact>
+    Public Sub Revoke_RemoveTakesTheSelectedAccountOffTheList()
+        ' The accounts step of the Revoke wizard: two accounts, the first selected, Remove.
+        Dim strShown As String = Nothing
+        RunTask("RevokePermissions", New Dictionary(Of String, Action(Of Form)) From {
+            {"RevokePermissionWizard", Sub(frmWizard As Form)
+                                           CType(Field(frmWizard, "AccountModeRadioButton"), RadioButton).Checked = True
+                                           Click(frmWizard, "cmdCancel")
+                                           CType(Field(frmWizard, "SourceGrid"), DataGridView).Rows.Add(mShare, "", "")
+                                           Click(frmWizard, "cmdCancel")
+                                           Dim objGrid As DataGridView = CType(Field(frmWizard, "TargetGrid"), DataGridView)
+                                           objGrid.Rows.Add("CORP\alice")
+                                           objGrid.Rows.Add("CORP\bob")
+                                           objGrid.ClearSelection()
+                                           objGrid.Rows(0).Selected = True
+                                           Run(frmWizard, "RemoveAccountsClick", frmWizard, EventArgs.Empty)
+                                           strShown = AllTexts(objGrid)
+                                           frmWizard.Visible = False
+                                       End Sub}})
+
+        Assert.DoesNotContain("CORP\alice", strShown)
+        Assert.Contains("CORP\bob", strShown)
+    End Sub
+
     ''' <summary>What a Revoke wizard shows: its grids, ticked permissions and chosen options.</summary>
     Private Shared Function RevokeWizardShows(ByVal frmWizard As Form) As String
         Dim strOptions() As String = {"AccountModeRadioButton", "ReadOnlyCheckBox", "DailyRadioButton", "MonthlyRadioButton", "IncludeSubfoldersCheckBox", "AllowInheritCheckBox", "OptPrimary"}
