@@ -120,6 +120,43 @@ Public Class ChangeAuditorJobsTests
         objConnection.Close()
     End Sub
 
+    <Fact>
+    Public Sub SavedFilterEditedOnTheAccessBackEndIsStored()
+        ' A saved filter of the Access Share report; the filter dialog saves its edit.
+        NewListenerDatabase()
+        Dim objFilter As Object = Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.SavedFilter2"), True)
+        objFilter.FilterTable = "NTFS_Saved_Filters"
+        objFilter.ReportID = [Enum].ToObject(mShell.GetType("NtfsSecurityReports.ReportHelpers+AuditReportType"), 1)
+        Dim objConnection As Object = CreateObject("ADODB.Connection")
+        Assert.True(mGlob.OpenConnection(objConnection, objFilter.MDBFileName))
+        objConnection.Execute("INSERT INTO [NTFS_Saved_Filters] VALUES ('HOST1 filter', '" & objFilter.ReportID.ToString() & "', '[Host Name]', '[Host Name] = HOST1')", , 128)
+        objFilter.Mode = [Enum].ToObject(mShell.GetType("NtfsSecurityReports.SavedFilter2+FilterMode"), 2)
+        Dim lstConditions As New ListBox()
+        lstConditions.Items.Add("[Change made by] = alice")
+        ' Its "saved" message is closed.
+        Dim tmrClose As New Windows.Forms.Timer With {.Interval = 200}
+        AddHandler tmrClose.Tick, Sub()
+                                      For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList()
+                                          frmOpen.Visible = False
+                                      Next
+                                  End Sub
+        tmrClose.Start()
+        Try
+            Assert.True(objFilter.SaveFilter("HOST1 filter", lstConditions, New ComboBox(), "[Change made by]"))
+        Finally
+            tmrClose.Stop()
+        End Try
+
+        Dim objRows As Object = objConnection.Execute("SELECT [Field] FROM [NTFS_Saved_Filters] WHERE [Filter Name] = 'HOST1 filter'")
+        Dim lstFields As New List(Of String)
+        Do Until objRows.EOF
+            lstFields.Add(objRows.Fields(0).Value)
+            objRows.MoveNext()
+        Loop
+        objConnection.Close()
+        Assert.Equal({"[Change made by]"}, lstFields)
+    End Sub
+
     ' The listener tables (the analyser's) in the data folder's ChangeAuditor.dat.
     Private Shared Function NewListenerDatabase() As String
         ' As at the program's start, My.Forms is made before the shell's other types are touched.
