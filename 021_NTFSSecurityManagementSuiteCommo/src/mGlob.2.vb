@@ -233,8 +233,15 @@ ErrorHandler:
         If aObjRs Is Nothing Then Exit Sub
 
         If aObjRs.state = 1 Then
+            On Error Resume Next
             aObjRs.Close()
-            If Err.Number Then aObjRs.CancelUpdate()
+            If Err.Number Then
+                WriteToLog(Err.Number, Err.Description, "mGlob", "CloseRecordset")
+                On Error GoTo ErrorHandler
+                aObjRs.CancelUpdate()
+                aObjRs.Close()
+            End If
+            On Error GoTo ErrorHandler
         End If
         ' Passing False keeps the closed recordset object for reuse.
         If abSetNothing Then
