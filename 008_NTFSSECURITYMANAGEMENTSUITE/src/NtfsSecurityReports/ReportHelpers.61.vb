@@ -145,7 +145,7 @@ Partial Module ReportHelpers
                                 nodSlash.Text += String.Empty
                             End If
 
-                            If Not tv.Nodes(0).Nodes.ContainsKey(rsTmp("Domain Name").Value) Then
+                            If Not tv.Nodes(0).Nodes.ContainsKey(rsTmp("Domain Name").Value) AndAlso Not tv.Nodes(0).Nodes.ContainsKey("D" & rsTmp("Domain Name").Value) Then
                                 nodNewMember = tv.Nodes(0).Nodes.Add(rsTmp("Domain Name").Value, rsTmp("Domain Name").Value, strImageKey, strImageKey)
                             End If
 
@@ -178,8 +178,8 @@ Partial Module ReportHelpers
                             nodSlash.Text += String.Empty
                         End If
 
-                        If Not tv.Nodes("Slash").Nodes.ContainsKey(rsTmp("Domain Name").Value) Then
-                            nodNewMember = tv.Nodes("Slash").Nodes.Add("", rsTmp("Domain Name").Value, strImageKey, strImageKey)
+                        If Not tv.Nodes("Slash").Nodes.ContainsKey(rsTmp("Domain Name").Value) AndAlso Not tv.Nodes("Slash").Nodes.ContainsKey("D" & rsTmp("Domain Name").Value) Then
+                            nodNewMember = tv.Nodes("Slash").Nodes.Add(rsTmp("Domain Name").Value, rsTmp("Domain Name").Value, strImageKey, strImageKey)
                         End If
 
 
