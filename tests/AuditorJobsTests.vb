@@ -538,6 +538,20 @@ Public Class AuditorJobsTests
         Assert.Equal(New String() {"Select at least one user/group account."}, mMessages.ToArray())
     End Sub
 
+    ''' <summary>
+    ''' An account report (221 and up) stores the accounts of the wizard's account grid by name
+    ''' (SaveAccountsListBR, as its Finish calls it for the chosen domain controller).
+    ''' </summary>
+    <Fact>
+    Public Sub BuiltinPermissionReport_AccountReportStoresTheChosenAccountNames()
+        DataHandler.CheckDb("Reports")
+        Dim grdAccounts As New DataGridView With {.AllowUserToAddRows = False}
+        grdAccounts.Columns.Add("Account Name", "Account Name")
+        grdAccounts.Rows.Add("corp\alice")
+        mShell.GetType("NtfsSecurityReports.ReportHelpers").GetMethod("SaveAccountsListBR").Invoke(Nothing, New Object() {grdAccounts, String.Empty, "Report224", "DC01", DataHandler.DbName("Reports"), ""})
+        Assert.Equal("corp\alice", Scalar(DataHandler.DbName("Reports"), "Select [Account Name] from [tblAccountsList] where [ReportID] = 'Report224'"))
+    End Sub
+
     <Fact>
     Public Sub BuiltinResourcesReport_WithNoServerAsksForOne()
         Dim objInfo As BuiltinReportSelectionInfo = Nothing
