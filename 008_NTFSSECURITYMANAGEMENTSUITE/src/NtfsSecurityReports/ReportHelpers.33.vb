@@ -391,6 +391,8 @@ Partial Module ReportHelpers
                                 Lstr_Error, _
                                 "PelveraNTFSSecurityManagementSuite", MessageBoxButtons.OK, _
                                 MessageBoxIcon.Asterisk)
+        Finally
+            CloseConnection(objConnectionObject)
         End Try
     End Function
 
