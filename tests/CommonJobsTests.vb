@@ -696,6 +696,18 @@ Public Class CommonJobsTests
         objConn.Close()
     End Sub
 
+    <Fact>
+    Public Sub EditAccountProfile_FindsTheSavedProfileAndNotAMissingOne()
+        ' A user/group scan profile saved in SavedUserProfile.dat; the edit opens the editor only
+        ' for a profile this check finds.
+        Dim objConn As Object = Nothing
+        Assert.True(mGlob.OpenConnection(objConn, mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler", ANY).GetValue(Nothing).DbName("SavedUserProfile")))
+        objConn.Execute("INSERT INTO [tblUserSavedProfiles] ([Profile Name]) VALUES ('Admins')")
+        objConn.Close()
+        Assert.True(CBool(Shell("ReportHelpers", "IsSavedAccountProfileExists", "Admins")))
+        Assert.False(CBool(Shell("ReportHelpers", "IsSavedAccountProfileExists", "Nobody")))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         DisposeOpenForms(mShell)
     End Sub
