@@ -140,8 +140,11 @@ ErrHandle:
         Dim SrcCon As Object = Nothing
         Dim DCon As Object = Nothing
         Dim SrcRS As Object = Nothing
+        Dim InTrans As Boolean = False
         If OpenDBConnectionEx(SrcCon, Sm) Then
             If OpenDBConnectionEx(DCon, Dm) Then
+                DCon.BeginTrans()
+                InTrans = True
                 Dim SrcSQL As String
                 Dim DSQL As String
                 Dim InfotbltCustomList As String
@@ -158,7 +161,7 @@ ErrHandle:
                     SrcSQL = "Select * from " & InfotbltCustomList
                     DCon.Execute("Delete from " & DSQL & " Where [TaskName] =" & Quotes("Task"), , 128S)
                 End If
-                If OpenRecordsetEx(SrcCon, SrcRS, SrcSQL) Then
+                If OpenRecordsetEx(DCon, SrcRS, SrcSQL) Then
                     Do While Not SrcRS.EOF
                         ' Every copied row is retagged with "Task" and "Report114". Its original
                         ' TaskName and ReportID are not kept, and only NodeText and NodeTag come
@@ -173,11 +176,17 @@ ErrHandle:
                     Loop
                     CloseRecordsetEx(SrcRS)
                 End If
+                DCon.CommitTrans()
+                InTrans = False
                 CloseDBConnectionEx(DCon)
             End If
             CloseDBConnectionEx(SrcCon)
         End If
 ExitHandle:
+        If InTrans Then
+            InTrans = False
+            DCon.RollbackTrans()
+        End If
         If Not SrcRS Is Nothing Then CloseRecordsetEx(SrcRS)
         If Not SrcCon Is Nothing Then CloseDBConnectionEx(SrcCon)
         If Not DCon Is Nothing Then CloseDBConnectionEx(DCon)
