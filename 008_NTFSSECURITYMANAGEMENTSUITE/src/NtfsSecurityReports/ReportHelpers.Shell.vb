@@ -153,27 +153,35 @@ Partial Module ReportHelpers
         Dim SrcRS As Object = Nothing
         Dim lstTables As New List(Of String) From {"tblFolderPermReportLevelOptions", "tblHostsListForObjectEnum"}
         Dim strTable As String
+        Dim blnInTrans As Boolean = False
         If blnTafleFstReports Then lstTables.Add("tblAccountsList")
         If blnTblFld_Shrd Then lstTables.Add("tblSharedFoldersList")
         If bltTafleFIdPerSmry Then lstTables.Add("tblFolderPermSpecificLevels")
         Try
             If Not OpenDBConnectionEx(SrcCon, CurrentDBName) Then Exit Sub
             If Not OpenDBConnectionEx(DCon, BackupDbName) Then Exit Sub
+            ' One transaction on DCon, rolled back on error; the rows are read through DCon too, as
+            ' both names give the same SQL database and tables.
+            DCon.BeginTrans()
+            blnInTrans = True
             For Each strName As String In lstTables
                 strTable = "[" & ADConnectionManager.GetSQLTablesName() & "Info" & strName & "]"
                 If Type = "Temp" Then
                     DCon.Execute("Delete from " & strTable, , 128S)
-                    If Not mGlob.OpenRecordsetEx(SrcCon, SrcRS, "Select * from " & strTable & " Where [TaskName] = " & Quotes(TaskName)) Then Continue For
+                    If Not mGlob.OpenRecordsetEx(DCon, SrcRS, "Select * from " & strTable & " Where [TaskName] = " & Quotes(TaskName)) Then Continue For
                 Else
                     DCon.Execute("Delete from " & strTable & " Where [TaskName] = " & Quotes(TaskName), , 128S)
-                    If Not mGlob.OpenRecordsetEx(SrcCon, SrcRS, "Select * from " & strTable) Then Continue For
+                    If Not mGlob.OpenRecordsetEx(DCon, SrcRS, "Select * from " & strTable) Then Continue For
                 End If
                 InsertTaskRows(SrcRS, DCon, strTable, TaskName)
                 CloseRecordsetEx(SrcRS)
                 SrcRS = Nothing
             Next
+            DCon.CommitTrans()
+            blnInTrans = False
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "mGlob", "MoveSettingsInfoOfPermissionsReportForTaskSQL")
+            If blnInTrans Then DCon.RollbackTrans()
         Finally
             If SrcRS IsNot Nothing Then CloseRecordsetEx(SrcRS)
             If DCon IsNot Nothing Then CloseDBConnectionEx(DCon)
