@@ -54,7 +54,7 @@ Partial Module ReportHelpers
                             ' read so far. After three rows, indices 0 to 2 hold paths and index 3
                             ' stays Nothing, so callers see one extra trailing slot.
                             ReDim Preserve lstItems(counter)
-                            If Not IsDBNull(adoRecordset("Folder Path").value.ToString) Then
+                            If Not IsDBNull(adoRecordset("Folder Path").value) Then
                                 lstItems(counter - 1) = adoRecordset("Folder Path").value.ToString
                                 If strReportType = "SACL" Then
                                     Dim objSFWrapper As New ShareFolderWrapper
@@ -119,7 +119,7 @@ Partial Module ReportHelpers
                 If blnREcordOpen Then
                     If Err.Number = 0 Then
                         Do While (Not (adoRecordset.Eof))
-                            If Not IsDBNull(adoRecordset("Folder Path").value.ToString) Then
+                            If Not IsDBNull(adoRecordset("Folder Path").value) Then
                                 lstItems.Add(adoRecordset("Folder Path").value.ToString)
                             End If
                             adoRecordset.Movenext()
