@@ -349,7 +349,7 @@ Partial Module ReportHelpers
                 If bRecordFound = True Then
                     If Err.Number = 0 Then
                         Do While Not rstTasks.Eof
-                            If Not IsDBNull(rstTasks("Folder Path").value.ToString()) Then
+                            If Not IsDBNull(rstTasks("Folder Path").value) Then
                                 lstItems.Add(rstTasks("Folder Path").value.ToString())
                             End If
                             rstTasks.Movenext()
