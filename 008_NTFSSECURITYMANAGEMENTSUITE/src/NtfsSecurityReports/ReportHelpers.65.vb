@@ -180,7 +180,7 @@ Partial Friend Module ReportHelpers
                 If Open_Recordset Then
                     If Err.Number = 0 Then
                         While Not rsADO.Eof
-                            If Not IsDBNull(rsADO("Folder Path").value.ToString) Then
+                            If Not IsDBNull(rsADO("Folder Path").value) Then
                                 lstItems.Add(rsADO("Folder Path").value.ToString)
                             End If
                             rsADO.Movenext()
@@ -335,7 +335,7 @@ Partial Friend Module ReportHelpers
                 If Open_Recordset Then
                     If Err.Number = 0 Then
                         While Not rsADO.Eof
-                            If Not IsDBNull(rsADO("Folder Path").value.ToString) Then
+                            If Not IsDBNull(rsADO("Folder Path").value) Then
                                 lstItems.Add(rsADO("Folder Path").value.ToString)
                             End If
                             ' The flags are reassigned on each row, so the values from the last
