@@ -102,7 +102,7 @@ Partial Module ReportHelpers
                     ' Rows are read only when the VB Err object shows no pending error.
                     If Err.Number = 0 Then
                         Do Until _ObjRecordset.Eof
-                            If Not IsDBNull(_ObjRecordset("Folder Path").value.ToString) Then
+                            If Not IsDBNull(_ObjRecordset("Folder Path").value) Then
                                 lstItems.Add(_ObjRecordset("Folder Path").value.ToString)
                             End If
                             _ObjRecordset.Movenext()
@@ -209,7 +209,7 @@ Partial Module ReportHelpers
                 If _IsRecordsetOpened = True Then
                     If Err.Number = 0 Then
                         Do Until _ObjRecordset.Eof
-                            If Not IsDBNull(_ObjRecordset("Folder Path").value.ToString) Then
+                            If Not IsDBNull(_ObjRecordset("Folder Path").value) Then
                                 lstItems.Add(_ObjRecordset("Folder Path").value.ToString)
                             End If
                             _ObjRecordset.Movenext()
