@@ -885,4 +885,16 @@ Public Class ManagerJobsTests
                              End Sub)
     End Sub
 
+    <Fact>
+    Public Sub ModifyPermissions_OpensFullyWhenNoScanProfileIsSaved()
+        ' The start makes the scan profile file; no profile is saved in it yet.
+        CObj(mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler").GetValue(Nothing)).CheckDb("SavedProfiles")
+        RunModifyPermissions(Sub(frmModify As Form)
+                                 Dim objTree As TreeView = CType(Field(frmModify, "FolderTree"), TreeView)
+                                 Assert.Equal("Add new profile", objTree.Nodes("SCANROOTSlash").Nodes("SCANROOTempty").Text)
+                                 ' The load goes on past the tree: the account to connect as is offered.
+                                 Assert.NotEmpty(CType(Field(frmModify, "UserNameComboBox"), ComboBox).Items)
+                             End Sub)
+    End Sub
+
 End Class
