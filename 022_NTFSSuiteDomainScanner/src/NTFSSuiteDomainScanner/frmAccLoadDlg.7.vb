@@ -53,7 +53,7 @@ Public Sub FillTreeWithScanProfileComputersWithDomains(ByRef ATTreeView As TreeV
                 ATTreeView.Nodes("SCANROOTSlash").Nodes("SCANROOTempty").SelectedImageKey = "dots"
             End If
 
-        End If
+        Else
         For intSP = 0 To UBound(AStr_Item)
             ' Outputs are reset before each profile so lists from the previous profile are not
             ' reused.
@@ -108,6 +108,7 @@ Public Sub FillTreeWithScanProfileComputersWithDomains(ByRef ATTreeView As TreeV
                 End If
             End If
         Next
+        End If
         Else
 
         If AStr_Item Is Nothing Then
