@@ -89,6 +89,31 @@ Namespace ADODB
             Return Run(CommandText, Nothing, RecordsAffected)
         End Function
 
+        ''' <summary>ADO's transaction on the connection: the SQLite file's own. Returns the level, 1.</summary>
+        Public Function BeginTrans() As Integer
+            Transaction("BEGIN")
+            Return 1
+        End Function
+
+        Public Sub CommitTrans()
+            Transaction("COMMIT")
+        End Sub
+
+        Public Sub RollbackTrans()
+            Transaction("ROLLBACK")
+        End Sub
+
+        Private Sub Transaction(ByVal sql As String)
+            If Db Is Nothing Then Throw Fail(OBJECT_CLOSED, "Operation is not allowed when the object is closed.")
+            Using cmd As SqliteCommand = NewCommand(sql, Nothing)
+                Try
+                    cmd.ExecuteNonQuery()
+                Catch ex As SqliteException
+                    Throw SqlFailed(ex)
+                End Try
+            End Using
+        End Sub
+
         Friend Function Run(ByVal sql As String, ByVal values As List(Of Object), ByRef affected As Object) As Recordset
             If Db Is Nothing Then Throw Fail(OBJECT_CLOSED, "Operation is not allowed when the object is closed.")
             If JetSql.IsSelect(sql) Then
