@@ -98,7 +98,7 @@ Partial Module ReportHelpers
                 If IsOpen Then
                     While Not rsPermission.EOF
                         strAcetype = rsPermission("Name").value.ToString
-                        If Not IsDBNull(strAcetype) Then
+                        If Not IsDBNull(rsPermission("Name").value) Then
                             If Not AceType.Contains(strAcetype) Then
                                 AceType.Add(strAcetype)
                             End If
