@@ -505,6 +505,23 @@ Public Class ManagerJobsTests
     End Sub
 
     <Fact>
+    Public Sub Revoke_ATemplatesOrphanedSidRowWithNoSidGivesNoSidToRevoke()
+        ' A revoke template's stored orphaned SIDs, one row of them with no SID, as the template's Edit reads them.
+        Dim objData As Object = mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler").GetValue(Nothing)
+        objData.CheckDb("Permission Manager")
+        Dim objConn As Object = CreateObject("ADODB.Connection")
+        objConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objData.DbName("Permission Manager"))
+        objConn.Execute("Insert into [tblRevokeSelectedOrphanedSIDs] ([TaskName], [SID]) values ('HR template', 'S-1-5-21-7-8-9-1104')")
+        objConn.Execute("Insert into [tblRevokeSelectedOrphanedSIDs] ([TaskName]) values ('HR template')")
+        objConn.Close()
+        Dim lstSIDs As New List(Of String)
+        Dim objArgs As Object() = {"HR template", lstSIDs}
+        mShell.GetType("NtfsSecurityReports.ReportHelpers").GetMethod("GetSelectedOrphanedSIDsforRevoke").Invoke(Nothing, objArgs)
+
+        Assert.Equal({"S-1-5-21-7-8-9-1104"}, CType(objArgs(1), List(Of String)))
+    End Sub
+
+    <Fact>
     Public Sub Templates_EditOfACopyAccountTemplateShowsItsChoicesAndFinishStoresAndRunsTheChange()
         ' "vC copy template" from the ribbon's wizard: two folders, from CORP\alice to CORP\bob and
         ' Everyone. Saved Templates, Edit: what the wizard shows, then the account to copy from changed
