@@ -234,14 +234,16 @@ Partial Module ReportHelpers
 
     Private Sub CopyScheduledReportRows(ByRef strMoveDataTo As String, ByRef strScheduledTable As String, ByRef strTempTable As String, Optional ByRef strScheduleTaskName As String = "")
 
-        ' Any ADO error jumps to the handler, which logs it and resumes at CleanUp. The routine
-        ' therefore never raises to the caller.
+        ' Any ADO error jumps to the handler, which logs it, rolls back what was already deleted or
+        ' inserted in the destination and resumes at CleanUp. The routine therefore never raises
+        ' to the caller.
         On Error GoTo DbErrorHandler
 
         Dim oCon_Modified As Object = Nothing, oCon_Scheduled As Object = Nothing
         Dim oRSet As Object = Nothing
         Dim bIsConnectionModifiedObjOpen, bIsConnectionScheduledObjOpen As Boolean
         Dim bIsRecordsetObjOpen As Boolean = False
+        Dim bInTrans As Boolean = False
         Dim strSelectSQL, strInsertSelectSQL, strTableName, strTableName_Modified As String
         strSelectSQL = String.Empty : strInsertSelectSQL = String.Empty : strTableName = String.Empty : bIsConnectionScheduledObjOpen = False : strTableName_Modified = String.Empty : bIsConnectionModifiedObjOpen = False
 
@@ -257,6 +259,8 @@ Partial Module ReportHelpers
 
         If (bIsConnectionScheduledObjOpen) Then
             If (bIsConnectionModifiedObjOpen) Then
+                oCon_Modified.BeginTrans()
+                bInTrans = True
                 ' Into Temp: the whole destination table is emptied first, then only this task's
                 ' rows are copied, so Temp ends up holding exactly one task.
                 If strMoveDataTo = "Temp" Then
@@ -299,6 +303,8 @@ Partial Module ReportHelpers
                     Loop
                     Call CloseRecordset(oRSet)
                 End If
+                oCon_Modified.CommitTrans()
+                bInTrans = False
                 Call CloseConnection(oCon_Scheduled)
             End If
             Call CloseConnection(oCon_Modified)
@@ -320,6 +326,10 @@ CleanUp:
 
 DbErrorHandler:
         mGlob.WriteToLog(Err.Number, Err.Description, "mGlob", "MoveExportInfoOfPermissionsForTask")
+        If bInTrans Then
+            bInTrans = False
+            oCon_Modified.RollbackTrans()
+        End If
         Resume CleanUp
     End Sub
 
