@@ -103,6 +103,31 @@ Public Class ChangeAuditorJobsTests
     End Sub
 
     <Fact>
+    Public Sub UserActivityCriteriaHandOnlyTheAddedAccountToTheReport()
+        ' The user-activity report's criteria as the main window shows them: the "Click here to
+        ' add" row opens the account dialog, one typed account is added there, then OK twice.
+        Dim objSelection As New EventsReportSelectionInfo With {.IsDialogCancelled = True}
+        Dim tmrDialog As New Timer With {.Interval = 50}
+        AddHandler tmrDialog.Tick, Sub()
+                                       Dim frmDialog As Form = Application.OpenForms.OfType(Of frmUserSelection)().FirstOrDefault(Function(f) f.Visible)
+                                       If frmDialog Is Nothing Then Exit Sub
+                                       tmrDialog.Stop()
+                                       CType(ManagerJobsTests.Field(frmDialog, "AccountNameTextBox"), TextBox).Text = "DOMAIN1\alice"
+                                       ManagerJobsTests.Click(frmDialog, "AddAccountButton")
+                                       ManagerJobsTests.Click(frmDialog, "OkButton")
+                                   End Sub
+        Using frmCriteria As New frmUserAccRptCriteria()
+            frmCriteria.ReportSelectionInfoObject = objSelection
+            frmCriteria.Show()
+            tmrDialog.Start()
+            GetType(frmUserAccRptCriteria).GetMethod("grdSelectedAccounts_CellClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frmCriteria, {Nothing, New DataGridViewCellEventArgs(0, 0)})
+            ManagerJobsTests.Click(frmCriteria, "OkButton")
+        End Using
+        Assert.False(objSelection.IsDialogCancelled)
+        Assert.Equal({"domain1\alice"}, objSelection.UsersList)
+    End Sub
+
+    <Fact>
     Public Sub EventSearchMovesTheChosenHostsEventsOfTheDateRangeIntoTheReportTables()
         Dim strDatabase As String = NewListenerDatabase()
         Dim objConnection As Object = AddShareEvents(strDatabase, {"HOST1|alice|5140|12/01/2026", "HOST1|bob|5142|12/01/2026", "HOST1|carol|5143|12/01/2026", "HOST1|dave|5140|11/20/2026", "HOST2|alice|5140|12/01/2026"})
