@@ -908,6 +908,10 @@ lblExit:
 
             objARKScanner = Nothing
             strUsrNames = Nothing
+            CloseRecordsetEx(rsSQLConnct)
+            CloseRecordsetEx(rsStatus)
+            CloseRecordsetEx(rsErrorInfo)
+            CloseDBConnectionEx(rs)
         End Try
 
     End Function
