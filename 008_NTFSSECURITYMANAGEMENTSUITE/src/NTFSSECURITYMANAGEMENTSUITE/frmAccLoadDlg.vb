@@ -303,6 +303,10 @@ Public Class frmAccLoadDlg
         Finally
             objLogon = Nothing
             strUserNames = Nothing
+            ReportHelpers.CloseRecordsetEx(rsAllAccounts)
+            ReportHelpers.CloseRecordsetEx(rsStatus)
+            ReportHelpers.CloseRecordsetEx(rsErrorInfo)
+            ReportHelpers.CloseDBConnectionEx(objBECon)
         End Try
     End Function
 
