@@ -142,6 +142,10 @@ L1:
         Finally
             objARKInfo = Nothing
             strServers = Nothing
+            CloseRecordsetEx(rsAccounts)
+            CloseRecordsetEx(rsStatus)
+            CloseRecordsetEx(rsErrorInfo)
+            CloseDBConnectionEx(objConnection)
         End Try
     End Function
     Private Sub LoadSavedUserProfileNodes(ByRef tvwUserList As TreeView)
