@@ -155,9 +155,11 @@ Partial Public Class DataHandler
             ' description logged are that exception's. The exception is not rethrown, so the
             ' caller cannot tell whether seeding completed.
             Call mGlob.WriteToLog(Err.Number, Err.Description, "DataHandler", "UpdateNewPrimaryKeys")
+            Call mGlob.CloseRecordset(objRst, True)
+            Call mGlob.CloseConnection(objConn)
         Finally
-            ' Only the references are dropped here. Closing is done in the Try block, which an
-            ' exception may skip.
+            ' Only the references are dropped here. Closing is done in the Try block, or in the
+            ' Catch after an exception.
             If Not objConn Is Nothing Then
                 objConn = Nothing
             End If
