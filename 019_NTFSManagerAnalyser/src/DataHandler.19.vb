@@ -42,7 +42,7 @@ Partial Public Class DataHandler
                             lclRS1.Update()
                             ' Keeps the first printer seen so the default rows below can reuse it.
                             ' It stays empty if no copied row has one.
-                            If mGlob.ISEmpty(strPrinter) Then strPrinter = lclRS("Printer").value
+                            If mGlob.ISEmpty(strPrinter) AndAlso Not IsDBNull(lclRS("Printer").value) Then strPrinter = lclRS("Printer").value
                             lclRS.MoveNext()
                         End While
                         lclRS1.Close()
@@ -54,6 +54,7 @@ Partial Public Class DataHandler
                 mGlob.OpenRecordsetEx(lclCon, lclRS, "Select [TaskName], [STab] from [" & strCheckTable & "tblSchedules] where [Option] is null group by [STab], [TaskName] order by [TaskName]")
                 If lclRS.State Then
                     ' 0 and 2 are the ADO forward-only cursor and pessimistic lock.
+                    If lclRS1 Is Nothing Then lclRS1 = CreateObject("ADODB.Recordset")
                     lclRS1.Open("Select * from " & strTargetTable & " where 1=2", lclCon, 0, 2)
                     If lclRS1.State Then
                         While Not lclRS.EOF
@@ -80,6 +81,12 @@ Partial Public Class DataHandler
             ' a full one.
             mGlob.WriteToLog(Err().Number, Err().Description, MODULE_NAME, "MoveScheduledReportsToNewTableSQL")
         Finally
+            If lclRS IsNot Nothing AndAlso lclRS.State Then lclRS.Close()
+            If lclRS1 IsNot Nothing AndAlso lclRS1.State Then
+                If lclRS1.EditMode <> 0 Then lclRS1.CancelUpdate()
+                lclRS1.Close()
+            End If
+            If lclCon IsNot Nothing AndAlso lclCon.State Then lclCon.Close()
             lclRS = Nothing
             lclRS1 = Nothing
             lclCon = Nothing
