@@ -442,6 +442,7 @@ Partial Public Class DataHandler
 
             'Close Database Connection
             Call CloseDBConnectionEx(GObj_DbCon)
+            Call CloseDBConnectionEx(objJetEx)
         Catch myerror As Exception
             ' In a VB Catch block, the Err object is filled from the caught exception, so
             ' Err.Number and Err.Description describe it. The function then returns the flag
@@ -451,6 +452,7 @@ Partial Public Class DataHandler
 
             'Close Database Connection
             Call CloseDBConnectionEx(GObj_DbCon)
+            Call CloseDBConnectionEx(objJetEx)
         End Try
         ' On normal completion this is False after the table-creation step. The earlier
         ' Returns give True only on the existing-database paths.
