@@ -42,6 +42,7 @@ Partial Public Class DataHandler
                             GoTo CreateFile
                         End If
                     Case Else
+                        AConnection.Close()
                         GoTo CreateFile
                 End Select
                 ' With the handler in place, an error from either close call goes on to the next
