@@ -94,6 +94,7 @@ Partial Public Class frmModifyPermissions
             ' then stops before adding any file.
             EnumerateFiles(UncPath, ParentNode)
         Catch pErr As Exception
+            FolderTree.EndUpdate()
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetFolders")
         End Try
 
