@@ -282,6 +282,7 @@ ErrHandler:
                 AddFileNodes(Me._currentPath, _currentNode)
 
             Catch ex As Exception
+                Me.FolderTree.EndUpdate()
                 WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetFolders")
             End Try
         End Sub
