@@ -9,9 +9,8 @@ Partial Module ReportHelpers
     ''' </summary>
     Private Sub MoveExportInfoOfReportsForTask(ByRef OldDb As String, ByRef OldServer As String, ByRef NewServer As String, ByRef ISAllReports As Boolean, Optional ByRef ReportName As String = "")
 
-        ' Any runtime error jumps to Err_Trap, which logs it and resumes at the cleanup. Each row
-        ' is inserted by its own Execute with no transaction, so rows copied before the error stay
-        ' in the target.
+        ' Any runtime error jumps to Err_Trap, which logs it, rolls back what was already deleted or
+        ' inserted in the target and resumes at the cleanup. Nothing is raised to the caller.
         On Error GoTo Err_Trap
 
         Dim oDbConnection As Object = Nothing
@@ -22,7 +21,7 @@ Partial Module ReportHelpers
         strTable = String.Empty
         strTable_New = String.Empty
         strSQL = String.Empty
-        Dim bOpen, bOpen_new, bOpen_Rec As Boolean
+        Dim bOpen, bOpen_new, bOpen_Rec, bInTrans As Boolean
         bOpen = False
         bOpen_new = False
         bOpen_Rec = False
@@ -40,6 +39,8 @@ Partial Module ReportHelpers
         ' Nothing is deleted or copied unless both the source and the target connection opened.
         If bOpen Then
             If bOpen_new Then
+                oDbConnection_New.BeginTrans()
+                bInTrans = True
                 ' With "Temp" as the source, only the named task's rows are read, but the whole
                 ' target table is cleared first. With any other source, every row is read and only
                 ' the named task's rows are cleared in the target.
@@ -182,6 +183,8 @@ Partial Module ReportHelpers
                     Loop
                     Call CloseRecordset(rs_Users, True)
                 End If
+                oDbConnection_New.CommitTrans()
+                bInTrans = False
                 ' The source connection is closed here only when the target also opened; otherwise
                 ' the cleanup below closes it.
                 Call CloseConnection(oDbConnection)
@@ -209,6 +212,10 @@ Err_Handler:
 Err_Trap:
         ' If the procedure generates an error
         Call NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "mGlob", "MoveExportInfoOfReportsForTask")
+        If bInTrans Then
+            bInTrans = False
+            oDbConnection_New.RollbackTrans()
+        End If
 
         Resume Err_Handler
     End Sub
