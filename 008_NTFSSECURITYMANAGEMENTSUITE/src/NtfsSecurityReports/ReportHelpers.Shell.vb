@@ -91,9 +91,12 @@ Partial Module ReportHelpers
         Dim DCon As Object = CreateObject("ADODB.Connection")
         Dim SrcRS As Object = CreateObject("ADODB.Recordset")
         Dim SrcSQL As String
+        Dim blnInTrans As Boolean = False
         Try
             If Not OpenConnection(SrcCon, Sm) Then Exit Sub
             If Not OpenConnection(DCon, Dm) Then Exit Sub
+            DCon.BeginTrans()
+            blnInTrans = True
             If En = "Temp" Then
                 SrcSQL = "Select * from [" & strTable & "] Where [TaskName] = " & Quotes(TaskName)
                 DCon.Execute("Delete from [" & strTable & "]", , 128S)
@@ -102,8 +105,11 @@ Partial Module ReportHelpers
                 DCon.Execute("Delete from [" & strTable & "] Where [TaskName] = " & Quotes(TaskName), , 128S)
             End If
             If OpenRecordSet(SrcRS, SrcSQL, SrcCon, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly) Then InsertTaskRows(SrcRS, DCon, "[" & strTable & "]", TaskName)
+            DCon.CommitTrans()
+            blnInTrans = False
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "mGlob", "CopyTaskTableRows")
+            If blnInTrans Then DCon.RollbackTrans()
         Finally
             CloseRecordset(SrcRS)
             CloseConnection(DCon)
