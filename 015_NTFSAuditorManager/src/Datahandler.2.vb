@@ -84,6 +84,9 @@ Partial Public Class DataHandler
         RS.Open("Select * from [tbl" + TableName + "]", ObjCon, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
         If Err.Number <> 0 Then
             MsgBox(Err.Description)
+            ObjCon.Close()
+            ObjCon = Nothing
+            RS = Nothing
             Return ExportAsMDB
         End If
 
@@ -117,6 +120,11 @@ Partial Public Class DataHandler
             Next
             If b_error = False Then
                 RS.Update()
+                If Err.Number <> 0 Then
+                    WriteToLog(Err.Number, Err.Description, "DataHandler", GStr_Tab + "- ExportAsMDB")
+                    RS.CancelUpdate()
+                    Err.Clear()
+                End If
             Else
                 RS.CancelUpdate()
             End If
