@@ -48,7 +48,7 @@ Partial Public Class Reports
             ' matches, so error rows stay visible.
             GetSQL = " From tblDomainMaster Where DomainName in (Select detail1 from tblReportConfig where detail1 is not null) And ( OSType in (select name from tblReportConfig where name is not null) or OSType like 'Error%')"
         ElseIf Sqlstr = "Report4" Then
-            GetSQL = " From tblDomainMaster Where DomainName in (Select detail1 from tblReportConfig where detail1 is not null) And servertype in (select detail from tblReportConfig where detail is not null) And  ostype in (select name from tblReportConfig where name is not null) or servername like 'Error%'"
+            GetSQL = " From tblDomainMaster Where DomainName in (Select detail1 from tblReportConfig where detail1 is not null) And ((servertype in (select detail from tblReportConfig where detail is not null) And  ostype in (select name from tblReportConfig where name is not null)) or servername like 'Error%')"
         ElseIf Sqlstr = "Report5" Then
             GetSQL = " From tblAppServers,tblDomainMaster Where tblAppServers.DomainName = tblDomainMaster.DomainName  And tblAppServers.ServerName = tblDomainMaster.ServerName  And ( OSType in (Select Name from tblReportConfig Where Name <> null) or OSType like 'Error%') And tblAppServers.DomainName in  (Select detail1 from tblReportConfig Where detail1 <> null)"
         ElseIf Sqlstr = "Report6" Then
@@ -77,7 +77,7 @@ Partial Public Class Reports
                     ' column that is already present. Example: criteria "Local Users", "Domain
                     ' Users" and "Local Groups" give "UserName like 'Error:%' or GroupName like
                     ' 'Error:%'".
-                    If InStr(strADcreteria, strUsrDefCriteria) = 0 Then strADcreteria = strADcreteria & IIf(strADcreteria = "", strUsrDefCriteria & " like 'Error:%'", " or " & strUsrDefCriteria & " like 'Error:%'")
+                    If strUsrDefCriteria <> "" AndAlso InStr(strADcreteria, strUsrDefCriteria) = 0 Then strADcreteria = strADcreteria & IIf(strADcreteria = "", strUsrDefCriteria & " like 'Error:%'", " or " & strUsrDefCriteria & " like 'Error:%'")
                 End If
             Next
             ' The error clause is ORed with the type filter, so rows whose user or group name
@@ -86,7 +86,7 @@ Partial Public Class Reports
             ' binds tighter than OR. The location test therefore reads: DomainName is a selected
             ' entry, or ServerName is a selected entry and DomainName is a single space. Rows
             ' stored with a blank domain are matched by server name instead.
-            GetSQL = " From tbluser where (type in (Select name from tblReportConfig where name <> null) or " & strADcreteria & ") And ReportID = 'Report8' And (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
+            GetSQL = " From tbluser where (type in (Select name from tblReportConfig where name <> null)" & IIf(strADcreteria = "", "", " or " & strADcreteria) & ") And ReportID = 'Report8' And (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
         ElseIf Sqlstr = "Report9" Then
             GetSQL = " From tbluser where (type in (Select name from tblReportConfig where name <> null) or UserName like 'Error:%') And ReportID = 'Report9' And (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
         ElseIf Sqlstr = "Report10" Then
@@ -103,7 +103,7 @@ Partial Public Class Reports
             strTable = "(" & strADcreteria & ")"
             ' Error rows are limited to the types built above, so a GroupName error appears only
             ' under a criterion that was selected.
-            GetSQL = " From tbluser where (type in (Select name from tblReportConfig where name <> null) or (GroupName like 'Error%' and Type in " & strTable & ")) And ReportID = 'Report10' And (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
+            GetSQL = " From tbluser where (type in (Select name from tblReportConfig where name <> null)" & IIf(strADcreteria = "", "", " or (GroupName like 'Error%' and Type in " & strTable & ")") & ") And ReportID = 'Report10' And (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
         ElseIf Sqlstr = "Report11" Then
             ' AND binds tighter than OR, so rows whose UserName starts with "Error" skip the type
             ' and Status tests; only the location and ReportID tests still apply. The same holds
@@ -217,9 +217,9 @@ Partial Public Class Reports
                     GetSQL = GetSQL & " Where " & sharePath
                 End If
             Else
-                GetSQL = " From [tblFiles-UserGroups] Where [tblFiles-UserGroups].[Full Path]"
+                GetSQL = " From [tblFiles-UserGroups]"
                 If Not IsNothing(sharePath) Then
-                    GetSQL = GetSQL & " And " & sharePath
+                    GetSQL = GetSQL & " Where " & sharePath
                 End If
             End If
 
