@@ -110,10 +110,11 @@ Partial Public Class Reports
 
                             For Each shareName As String In colShareFolderNames
 
-                                ' strPreviousScan is not updated inside this loop, so the prompt
-                                ' appears once for each enumerated share.
+                                ' strPreviousScan is cleared after the prompt, so the prompt
+                                ' appears once for this server and its answer applies to every share.
                                 If strPreviousScan = "C" Then
                                     result = MessageBox.Show("The previous data collection was canceled." & vbNewLine & "Do you want to refresh data ?", mVariables.GStr_MsgCap, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+                                    strPreviousScan = String.Empty
                                 End If
                                 ' result is declared once and keeps its last answer. If no prompt
                                 ' was ever shown, it stays None and the Else branch records the
