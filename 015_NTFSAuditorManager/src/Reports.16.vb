@@ -174,9 +174,9 @@ Partial Public Class Reports
                         For Each Item As String In ShareFolders
 
                             'Share
-                            If StartTime = "C" Then
-                                ' While StartTime stays "C", the prompt appears again for every
-                                ' share and every later folder. dlgResult is never reset, so an
+                            If StartTime = "C" And dlgResult = System.Windows.Forms.DialogResult.None Then
+                                ' The prompt appears at most once per call, for the first
+                                ' share or folder met with "C". dlgResult is never reset, so an
                                 ' answer carries over to later entries. Before any prompt it holds
                                 ' None, and entries are added.
                                 dlgResult = MessageBox.Show("The previous data collection was canceled." & vbCrLf & "Do you want to refresh data ?", GStr_MsgCap, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
@@ -259,7 +259,7 @@ Partial Public Class Reports
                         Next
                     Else
 
-                        If StartTime = "C" Then
+                        If StartTime = "C" And dlgResult = System.Windows.Forms.DialogResult.None Then
                             dlgResult = MessageBox.Show("The previous data collection was canceled." & vbCrLf & "Do you want to refresh data ?", GStr_MsgCap, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                         End If
 
