@@ -162,19 +162,19 @@ Partial Public Class Reports
                             ' adds no row and shows no prompt for this entry.
                             GStr_NetShareNames = EnumerateShares(DBFileNameArray(GI), GStr_DomainName, True)
                             For Each GStr_ShareName As String In GStr_NetShareNames
-                                ' GI_DRV is only assigned when the stored status is "C", and it
-                                ' keeps its value for later shares and later entries. Before any
-                                ' prompt it holds DialogResult.None, which falls to the Else
-                                ' branch. After a Yes, later shares are taken without asking
-                                ' unless their own status is also "C". A status of "C" asks again
-                                ' for every share in the list.
-                                If GStr_ReportStatus = "C" Then
+                                ' GI_DRV is only assigned when the stored status is "C" and
+                                ' WndHandle > 0, and it keeps its value for later shares and
+                                ' later entries. Before any prompt it holds DialogResult.None,
+                                ' which falls to the Else branch. After a Yes, later shares are
+                                ' taken without asking unless their own status is also "C". A
+                                ' status of "C" asks again for every share in the list.
+                                If GStr_ReportStatus = "C" And WndHandle > 0 Then
                                     GI_DRV = MessageBox.Show("The previous data collection was canceled." & vbCrLf & "Do you want to refresh data ?", GStr_MsgCap, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                                 End If
                                 ' The Yes branch and the Else branch append the same row, so only
                                 ' No changes the outcome. Both tests also require WndHandle > 0.
-                                ' With a zero or negative handle the prompt is still shown, but
-                                ' the answer is ignored and the share is always collected.
+                                ' With a zero or negative handle no prompt is shown and the
+                                ' share is always collected.
                                 If GI_DRV = DialogResult.Yes And WndHandle > 0 Then 'The report already exists. Do you want to refresh the data ?
                                     ' Every array below grows in the same step and uses the same
                                     ' index for one row. The export loop joins ReportDetails(i),
@@ -239,7 +239,7 @@ Partial Public Class Reports
                                 End If
                             Next
                         Else
-                            If GStr_ReportStatus = "C" Then
+                            If GStr_ReportStatus = "C" And WndHandle > 0 Then
                                 GI_DRV = MessageBox.Show("The previous data collection was canceled." & vbCrLf & "Do you want to refresh data ?", GStr_MsgCap, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                             End If
                             If GI_DRV = DialogResult.Yes And WndHandle > 0 Then 'The report already exists. Do you want to refresh the data ?
@@ -321,6 +321,8 @@ Partial Public Class Reports
                 ' Indexes 0 and 1 are read below, so Tables must hold at least two names.
                 ' Report218 is the exception and reads only index 0.
                 GArr_Tables = Tables.Clone
+
+                Try
 
                 ' With SQL Server the late-bound object writes through the recordsets opened here.
                 ' With Access only IsMDB is set and no recordset is handed over.
@@ -467,6 +469,7 @@ Partial Public Class Reports
 
                 End If
 
+                Finally
                 ' Recordsets and the connection are released here only on SQL Server, and only for
                 ' reports other than 214, 224, 215 and 225.
                 If ADConnectionManager.BackEndDatabase = 1 Then
@@ -476,15 +479,15 @@ Partial Public Class Reports
                         CloseDBConnectionEx(GObj_DbCon)
                     End If
                 End If
+                End Try
 
                 For GI_Counter = 0 To UBound(ReportDetails)
                     ' Trim turns an empty slot into "", so this check skips the unused slot at the
                     ' end of every array.
                     If Trim(ReportDetails(GI_Counter)) <> "" Then
-                        ' The last field is GBln_IncludeMember as it stood after the final
-                        ' selection entry, not a per-row value. Every exported key in a run
-                        ' therefore ends with the same value.
-                        GStr_ReportSection = ReportDetails(GI_Counter) & "|" & GArr_ControlFlag(GI_Counter) & "|" & AclId(GI_Counter) & "|" & GBln_IncludeShares & "|" & GBln_IncludeMember
+                        ' The last field is the row's own include-member value, matching the
+                        ' status key built for its selection entry.
+                        GStr_ReportSection = ReportDetails(GI_Counter) & "|" & GArr_ControlFlag(GI_Counter) & "|" & AclId(GI_Counter) & "|" & GBln_IncludeShares & "|" & GArr_IncludeMember(GI_Counter)
 
                         If Not txtReportStatus Is Nothing Then
                             GStr_ProgressText = txtReportStatus.Text
