@@ -171,8 +171,8 @@ Partial Public Class Reports
                     strFields = " ORDER BY [Full Path], [Folder Path],  [Sub-Folders], [Object Type], [Owner], [User Name],[Account Type],[Access Type],[Inherited],[Security], [Apply To]"
                 Case Else
 
-                    ' Unlike the named reports, these branches return a bare column list with no
-                    ' ORDER BY keyword. AdvancedPermissions is tested first, then
+                    ' These branches pick a bare column list, and the ORDER BY keyword is added
+                    ' after them. AdvancedPermissions is tested first, then
                     ' BasicPermissions, then CommonPermissions, then the IsBasic and IsAuditReport
                     ' fallback.
                     If IsSearchReport Then
@@ -254,6 +254,9 @@ Partial Public Class Reports
                         End If
 
 
+                        If strFields IsNot Nothing Then
+                            strFields = " ORDER BY " & strFields
+                        End If
                     Else
                         strFields = Nothing
                     End If
