@@ -202,7 +202,7 @@ Partial Public Class Reports
                     'Compare Report 
                 Case "Report257"
                     ' Index 0 holds the folder table and index 1 its security table.
-                    ReDim varTab(2)
+                    ReDim varTab(1)
                     If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         ' Compare tables take the timestamp but no task name.
                         varTab(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblCompare-Folder]"
@@ -213,7 +213,7 @@ Partial Public Class Reports
                     End If
                     'Compare Report - Export
                 Case "Report258"
-                    ReDim varTab(2)
+                    ReDim varTab(1)
                     If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = backendDatabase.SQLServer Then
                         ' The export variant of the compare report uses its own pair of tables,
                         ' separate from Report257.
