@@ -70,6 +70,10 @@ Partial Public Class Reports
 
 err_trap:
 
+        If Err.Number <> 0 Then
+            Call WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Auditor-modglob", "GetFolderOptionsForSharedFolder")
+        End If
+
         If ADConnectionManager.BackEndDatabase = 0 Then
             If Not objFldRst Is Nothing Then
                 If objFldRst.State Then objFldRst.Close()
