@@ -101,11 +101,11 @@ Partial Public Class Reports
                         ' given for an earlier share still decides later shares whose status
                         ' is not "C". Until a prompt has been shown, it is DialogResult.None
                         ' and the share falls to the Else branch.
-                        If ReportStatus = "C" Then
+                        If ReportStatus = "C" And WindowID > 0 Then
                             EImpAll = MessageBox.Show("The previous data collection was canceled." & vbNewLine & "Do you want to refresh data ?", mVariables.GStr_MsgCap, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                         End If
                         ' Yes and No only matter when WindowID > 0. With WindowID 0 or below,
-                        ' every share is kept, even after a No answer.
+                        ' no prompt is shown and every share is kept.
                         If EImpAll = DialogResult.Yes And WindowID > 0 Then
                             TableCreate = TableCreate + 1
                             ' ReDim Preserve to upper bound TableCreate leaves one trailing
@@ -276,7 +276,7 @@ Crowbar:
                         Call GetBuiltinReportStatus(TrusteeName, Report_Name, IIf(ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess, .DbName(), .SingleSQLDbName()), ReportStatus, objDataHandler.Gstr_TableTimeStamp)
                         ' EImpAll carries over between shares. A single answer can decide
                         ' shares that were never prompted.
-                        If ReportStatus = "C" Then
+                        If ReportStatus = "C" And WindowID > 0 Then
                             EImpAll = MessageBox.Show("The previous data collection was canceled." & vbNewLine & "Do you want to refresh data ?", mVariables.GStr_MsgCap, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                         End If
                         ' The answer only counts when WindowID > 0. Otherwise every share is
