@@ -31,6 +31,9 @@ Partial Public Class Reports
 
         Catch ex As Exception
             Call mGlob.WriteToLog(Err.Number, Err.Description, "reports", "CollectDomainList")
+        Finally
+            If adoRs IsNot Nothing AndAlso adoRs.State <> 0 Then adoRs.Close()
+            If adoConn IsNot Nothing AndAlso adoConn.State <> 0 Then adoConn.Close()
         End Try
         Exit Sub
     End Sub
