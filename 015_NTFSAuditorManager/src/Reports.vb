@@ -717,6 +717,8 @@ Err_Handler:
                     strDescription = "This report lists all files and folders and their ownership."
                 Case "Report219"     'Permission Report
                     strDescription = "This report lists all permissions on a specified folder"
+                Case "Report301"    'Currently Logged on Users
+                    strDescription = "This report lists all machines with their currently logged on User account."
                 Case "Report304"    'Scheduled Tasks Report
                     strDescription = "This report lists all scheduled tasks in a machine."
                 Case "Report305"    'Installed Applications Report
