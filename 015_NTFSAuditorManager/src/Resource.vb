@@ -113,7 +113,11 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
                     ' Grouping on every selected column returns each distinct permission row once,
                     ' collapsing duplicates from the security join. A custom field list for
                     ' Folders or Files must still be valid against this fixed GROUP BY.
-                    Groupstring = " GROUP BY [Share Name], [Folder Path], [Sub-Folders], [Owner], [User Name], [Security], [Inherited], [Apply To]"
+                    If ListOption = "Contents" Then
+                        Groupstring = " GROUP BY [Folder Name], [Folder Path]"
+                    Else
+                        Groupstring = " GROUP BY [Share Name], [Folder Path], [Sub-Folders], [Owner], [User Name], [Security], [Inherited], [Apply To]"
+                    End If
                 Case "Files"
                     ' SNo is grouped on although it is not selected, so the ORDER BY on it stays
                     ' valid. SQL Server requires ordered columns to appear in the GROUP BY of a
@@ -223,11 +227,19 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
                         FromClause = " From [" & ADConnectionManager.GetSQLDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & mObj_DataHandler.Gstr_TableTimeStamp & "tblOpenFiles] Where [Host Name]=" & Quotes("\\" & mObj_DataHandler.GStr_Host)
                     End If
                 Case "Data Sources"
-                    FromClause = " From tblDSN Where [Host Name]=" & _
-                Quotes("\\" & mObj_DataHandler.GStr_Host)
+                    If ADConnectionManager.BackEndDatabase = 0 Then
+                        FromClause = " From tblDSN Where [Host Name]=" & _
+                    Quotes("\\" & mObj_DataHandler.GStr_Host)
+                    Else
+                        FromClause = " From [" & ADConnectionManager.GetSQLDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & mObj_DataHandler.Gstr_TableTimeStamp & "tblDSN] Where [Host Name]=" & Quotes("\\" & mObj_DataHandler.GStr_Host)
+                    End If
                 Case "Scheduled Tasks"
-                    FromClause = " From tblScheduledTasks Where [Host Name]=" & _
-                Quotes("\\" & mObj_DataHandler.GStr_Host)
+                    If ADConnectionManager.BackEndDatabase = 0 Then
+                        FromClause = " From tblScheduledTasks Where [Host Name]=" & _
+                    Quotes("\\" & mObj_DataHandler.GStr_Host)
+                    Else
+                        FromClause = " From [" & ADConnectionManager.GetSQLDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & mObj_DataHandler.Gstr_TableTimeStamp & "tblScheduledTasks] Where [Host Name]=" & Quotes("\\" & mObj_DataHandler.GStr_Host)
+                    End If
                 Case "Others"
                     If ADConnectionManager.BackEndDatabase = 0 Then
                         FromClause = " From tblOther Where [Host Name]=" & _
@@ -527,19 +539,25 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
                             Else
                                 Exit Function
                             End If
+                        Else
+                            Exit Function
                         End If
                     End If
 
                     If AStr_Status = "Canceled" Then
-                        Dlg_Result = MsgBox("The previous data collection was canceled." _
-                        & vbCrLf & "Do you want to refresh data ?", MsgBoxStyle.OkCancel + MsgBoxStyle.AbortRetryIgnore + MsgBoxStyle.Question, mVariables.GStr_MsgCap)
+                        If (mObj_DataHandler.GStr_Interactive = "Y") Then
+                            Dlg_Result = MsgBox("The previous data collection was canceled." _
+                            & vbCrLf & "Do you want to refresh data ?", MsgBoxStyle.OkCancel + MsgBoxStyle.AbortRetryIgnore + MsgBoxStyle.Question, mVariables.GStr_MsgCap)
 
-                        ' Cancel is the only answer for which Collect returns False. No keeps the
-                        ' earlier data and returns True.
-                        If Dlg_Result = MsgBoxResult.Cancel Then
-                            Collect = False
-                            Exit Function
-                        ElseIf Dlg_Result = MsgBoxResult.No Then
+                            ' Cancel is the only answer for which Collect returns False. No keeps the
+                            ' earlier data and returns True.
+                            If Dlg_Result = MsgBoxResult.Cancel Then
+                                Collect = False
+                                Exit Function
+                            ElseIf Dlg_Result = MsgBoxResult.No Then
+                                Exit Function
+                            End If
+                        Else
                             Exit Function
                         End If
                     End If
@@ -750,6 +768,13 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
             ' are passed straight to the collector.
             Obj_Collectionobject.GetFolderDetails(.GStr_Host, .CollectionKey, ListOfShares, ListOption, ListWhat, Enumerate, SubFolderLevel, HideIdenticalPermissions, StrMDBPath)
             '**Objects are to be closed very fast.
+            If ADConnectionManager.BackEndDatabase = 1 Then
+                Call CloseRecordsetEx(RstSQLConnect)
+                Call CloseRecordsetEx(RstSQLConSecurity)
+                Call CloseRecordsetEx(RstStatus)
+                Call CloseRecordsetEx(RstErrorInfo)
+                Call CloseDBConnectionEx(RstOleDBCon)
+            End If
 
             Obj_Collectionobject = Nothing
 
@@ -857,6 +882,13 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
             Obj_Collectionobject.GetFileDetails(.GStr_Host, .CollectionKey, ListOfShares, Enumerate, SubFolderLevel, HideIdenticalPermissions, StrMDBPath)
 
             '**Objects are to be closed very fast.
+            If ADConnectionManager.BackEndDatabase = 1 Then
+                Call CloseRecordsetEx(RstSQLConnect)
+                Call CloseRecordsetEx(RstSQLConSecurity)
+                Call CloseRecordsetEx(RstStatus)
+                Call CloseRecordsetEx(RstErrorInfo)
+                Call CloseDBConnectionEx(RstOleDBCon)
+            End If
             Obj_Collectionobject = Nothing
             AStr_Status = GetReportStatusWithTableName("\\" & .GStr_Host, .CollectionKey, StrMDBPath, BlnInteractive, ADConnectionManager.GetSQLTablesName & mObj_DataHandler.Gstr_TableTimeStamp & "tblError", ADConnectionManager.GetSQLTablesName & mObj_DataHandler.Gstr_TableTimeStamp & "tblStatus", ReportGenerated)
         End With
