@@ -95,9 +95,9 @@ Namespace NTFSChangeAuditorAnalyser
         ''' rethrown.
         ''' </summary>
         Public Function UpdateSharesWithDomainInfo(ByVal servername As String, ByVal CollectionKey As String, ByVal dbname As String, ByVal domainname As String, ByVal strResName As String) As Boolean
+            Dim connection As Object = Nothing
+            Dim Recordset As Object = Nothing
             Try
-                Dim connection As Object = Nothing
-                Dim Recordset As Object = Nothing
                 NTFSSecurityManagementSuiteCommon.mGlob.OpenDBConnectionEx(connection, dbname)
                 ' Share records store the server name in UNC form, so the "\\" prefix is needed to
                 ' match. For example, "FS01" matches rows holding "\\FS01".
@@ -112,8 +112,15 @@ Namespace NTFSChangeAuditorAnalyser
                 Loop
                 NTFSSecurityManagementSuiteCommon.mGlob.CloseRecordsetEx(Recordset)
                 NTFSSecurityManagementSuiteCommon.mGlob.CloseDBConnectionEx(connection)
+                UpdateSharesWithDomainInfo = True
             Catch ex As Exception
                 NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "Mglob", "UpdateSharesWithDomainInfo")
+                If Not Recordset Is Nothing Then
+                    If Recordset.State Then Recordset.Close()
+                End If
+                If Not connection Is Nothing Then
+                    If connection.State Then connection.Close()
+                End If
             End Try
         End Function
 #End Region
@@ -187,12 +194,12 @@ Namespace NTFSChangeAuditorAnalyser
                     End If
                 End If
             Catch ex As Exception
-                Call NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Cnt, strErrDescription, "mGlob", "GetReportStatusWithTableName")
+                Call NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "mGlob", "GetReportStatusWithTableName")
                 ' Any exception, including one from the dialog or the table clear, reports "Error"
                 ' to the caller.
                 GetReportStatusWithTableName = "Error"
             Finally
-                Cursor.Current = Cursors.WaitCursor
+                Cursor.Current = Cursors.Default
                 ' Each object is closed only while its State is open, because ADO raises an error
                 ' when Close is called on a closed object.
                 If Not Rs1 Is Nothing Then
