@@ -224,6 +224,8 @@ Public Class Audit
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, cstrModuleName, "CheckForServiceTables")
+        Finally
+            Database.CloseSQLCOnnection(cn)
         End Try
     End Sub
     ''' <summary>
@@ -313,6 +315,8 @@ Public Class Audit
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, cstrModuleName, "CheckForServiceMDBTables")
+        Finally
+            If Not cn Is Nothing AndAlso cn.State <> 0 Then cn.Close()
         End Try
     End Sub
 
@@ -433,8 +437,12 @@ Public Class Audit
     Public ReadOnly Property Description() As String Implements IWindowsServiceManager.Description
         Get
             Dim objService As NTFSChangeAuditorUtility.WindowsService = Nothing
-            objService = New NTFSChangeAuditorUtility.WindowsService("NTFS Listener Service")
-            Return objService.Description
+            Try
+                objService = New NTFSChangeAuditorUtility.WindowsService("NTFS Listener Service")
+                Return objService.Description
+            Finally
+                If Not objService Is Nothing Then objService.Dispose()
+            End Try
         End Get
     End Property
 
