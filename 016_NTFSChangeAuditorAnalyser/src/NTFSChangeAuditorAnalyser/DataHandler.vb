@@ -118,6 +118,7 @@ Public Class DataHandler
                             AObj_ObjSqlConnection.Execute("Create Table [" & GetSQLTablesName & AStr_ResourceName & "tblADServers]([Domain Name] nvarchar(255), [Host Name] nvarchar(255), [Server Type] nvarchar(255))", , 128S)
                         End If
                 End Select
+                CheckSQLDBTables = True
             Else
                 If Not String.IsNullOrEmpty(AStr_ErrorInfo) Then
                     MsgBox(AStr_ErrorInfo, vbExclamation, "NTFS Change Auditor")
@@ -336,10 +337,15 @@ L0:
                                                    "ReportGenerated Date")
                     MDBConnection.execute(StrCreateQuery, , 128S)
                 End If
+                CheckForServiceTables = True
             End If
 
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, MStr_Filer, "CheckForServiceMDBTables")
+        Finally
+            If MDBConnection IsNot Nothing Then
+                CloseConnection(MDBConnection)
+            End If
         End Try
     End Function
 
