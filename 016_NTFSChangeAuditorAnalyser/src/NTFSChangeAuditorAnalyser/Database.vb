@@ -269,6 +269,9 @@ Public Class Database
         Catch ex As Exception
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, ex.Message, "NTFSChangeAuditorAnalyser.Database", "DeleteAndCreateSQLDataBase")
             MsgBox(ex.Message)
+        Finally
+            SQLCmd.Dispose()
+            CloseSQLCOnnection(objSQLCon)
         End Try
     End Sub
 
@@ -310,6 +313,9 @@ Public Class Database
 
         Catch ex As Exception
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, ex.Message, "NTFSChangeAuditorAnalyser.Database", "CheckAndDeleteSQLDataBase")
+        Finally
+            SQLCmd.Dispose()
+            CloseSQLCOnnection(objSQLCon)
         End Try
     End Sub
 
@@ -704,12 +710,10 @@ Public Class Database
         Try
             If ObjCN IsNot Nothing Then
                 If (ObjCN.State = ConnectionState.Open) Then
-                    objOLECMD = New OleDbCommand("SELECT name FROM SYS.TABLES WHERE [name]=?", ObjCN)
-                    ' OLE DB binds ? placeholders by position, so the parameter name given here
-                    ' has no effect.
-                    objOLECMD.Parameters.AddWithValue("?", If(tableName, String.Empty))
-                    ReturnValue = objOLECMD.ExecuteScalar()
-                    objOLECMD.Dispose()
+                    Dim dtSchema As DataTable = ObjCN.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, If(tableName, String.Empty), "TABLE"})
+                    If dtSchema IsNot Nothing AndAlso dtSchema.Rows.Count > 0 Then
+                        ReturnValue = dtSchema.Rows(0)("TABLE_NAME")
+                    End If
                     bExists = False
                     If (Not String.IsNullOrEmpty(ReturnValue)) Then
                         If tableName.CompareTo(ReturnValue) = 0 Then
