@@ -58,9 +58,9 @@ Public Class Enumerator
                 objARK_a.bstrInteractive = .GStr_Interactive
                 objARK_a.ErrorLogFileName = .GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
 
-                If Not GetSQLRecordSet(rsSQLConnct_a, objConnection_a, ADConnectionManager.GetSQLDBName, "Select * from [" & ADConnectionManager.GetSQLTablesName & "EnumerationtblShares] where 1=2") Then Exit Function
-                If Not GetSQLRecordSet(rsSQLConnct_a, rsStatus_a, ADConnectionManager.GetSQLDBName, "Select * from [" & ADConnectionManager.GetSQLTablesName & "EnumerationtblStatus] where 1=2") Then Exit Function
-                If Not GetSQLRecordSet(rsSQLConnct_a, rsErrorInfo_a, ADConnectionManager.GetSQLDBName, "Select * from  [" & ADConnectionManager.GetSQLTablesName & "EnumerationtblError] where 1=2") Then Exit Function
+                If Not GetSQLRecordSet(rsSQLConnct_a, objConnection_a, ADConnectionManager.GetSQLDBName, "Select * from [" & ADConnectionManager.GetSQLTablesName & "EnumerationtblShares] where 1=2") Then CollectFolderWithDictionary = False : Exit Function
+                If Not GetSQLRecordSet(rsSQLConnct_a, rsStatus_a, ADConnectionManager.GetSQLDBName, "Select * from [" & ADConnectionManager.GetSQLTablesName & "EnumerationtblStatus] where 1=2") Then CollectFolderWithDictionary = False : Exit Function
+                If Not GetSQLRecordSet(rsSQLConnct_a, rsErrorInfo_a, ADConnectionManager.GetSQLDBName, "Select * from  [" & ADConnectionManager.GetSQLTablesName & "EnumerationtblError] where 1=2") Then CollectFolderWithDictionary = False : Exit Function
 
                 objARK_a.IsMDB = False
 
@@ -70,6 +70,7 @@ Public Class Enumerator
 
                 For Each objDUNPInfo_3 In varServers
                     Str_ServerNm_3 = objDUNPInfo_3.ServerName
+                    If Array.IndexOf(ArrServerNames_a, Str_ServerNm_3) < 0 Then Continue For
 
                     objARK_a.EnumerateObjectsEx(Str_ServerNm_3, .CollectionKey, .DbName(MODULE_NAME), objDUNPInfo_3.UserName, objDUNPInfo_3.Password)
 
@@ -85,6 +86,7 @@ Public Class Enumerator
             End With
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, THIS_CLASS, "CollectFolderWithDictionary")
+            CollectFolderWithDictionary = False
         End Try
     End Function
     Private ReadOnly Property VarTables() As String()
@@ -92,7 +94,7 @@ Public Class Enumerator
             Dim Arr_TableNames() As String = Nothing
             With objDataHandler
                 Select Case Replace(.GStr_Tab, "Reports-", String.Empty)
-                    Case "Reports-Enumeration-UserGroups"
+                    Case "Enumeration-UserGroups"
                         ReDim Arr_TableNames(0)
                         If ADConnectionManager.BackEndDatabase = 1 Then
                             Arr_TableNames(0) = "[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblAllAccounts]"
