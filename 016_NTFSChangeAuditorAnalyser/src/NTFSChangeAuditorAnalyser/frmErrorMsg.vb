@@ -57,15 +57,15 @@ Friend Class frmErrormsg
         PrintLine(lngVal, "Operating System : " & objAI.GetOs(Environ("COMPUTERNAME")))
         PrintLine(lngVal, "-----------------------------------------------------------------------------------------------------------")
         PrintLine(lngVal, "Date             : " & Today.ToString("MM-dd-yyyy"))
-        PrintLine(lngVal, "Time             : " & TimeOfDay.ToString("hh:mm:ss"))
+        PrintLine(lngVal, "Time             : " & TimeOfDay.ToString("HH:mm:ss"))
         PrintLine(lngVal, "-----------------------------------------------------------------------------------------------------------")
 
         With GrdErr
             For lngRowCount = 0 To .RowCount - 1
                 For lng = 0 To .ColumnCount - 1
-                    ' Values are written unquoted, each followed by a comma, so every line ends
-                    ' with one, e.g. srv1,Share,Access denied,
-                    Print(lngVal, .Rows(lngRowCount).Cells(lng).Value & ",")
+                    ' Values are written each followed by a comma, quoted only when they hold a
+                    ' comma, quote or line break, so every line ends with one, e.g. srv1,Share,Access denied,
+                    Print(lngVal, CsvField(.Rows(lngRowCount).Cells(lng).Value & "") & ",")
                 Next
                 PrintLine(lngVal, "")
             Next
@@ -90,6 +90,13 @@ DeleteDBError:
         Resume Exit_Err
 
     End Sub
+
+    Private Function CsvField(ByVal strValue As String) As String
+        If InStr(strValue, ",") > 0 Or InStr(strValue, """") > 0 Or InStr(strValue, vbCr) > 0 Or InStr(strValue, vbLf) > 0 Then
+            Return """" & Replace(strValue, """", """""") & """"
+        End If
+        Return strValue
+    End Function
 
     ''' <summary>
     ''' Runs each time the form regains focus, not just the first time, so the grid is rebuilt on
@@ -167,10 +174,10 @@ DeleteDBError:
         End If
 Exit_Err:
         LockWindowUpdate(0)
-        If lsdRec.State Then
+        If Not lsdRec Is Nothing AndAlso lsdRec.State Then
             lsdRec.Close()
         End If
-        If lsdApp.State Then
+        If Not lsdApp Is Nothing AndAlso lsdApp.State Then
             lsdApp.Close()
         End If
         lsdRec = Nothing
@@ -178,6 +185,7 @@ Exit_Err:
         Exit Sub
 
 LoadError:
+        boNoService = True
         MsgBox("The following error occurred loading the report status:" & vbCrLf & Err.Description, MsgBoxStyle.Exclamation, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap)
         WriteToLog(Err.Number, Err.Description, strModuleName, "LoadErrorInfo")
         Resume Exit_Err
