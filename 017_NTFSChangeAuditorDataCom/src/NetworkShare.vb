@@ -80,8 +80,8 @@ Public Class NetworkShare
                         ListOfShares.Add(Share1.netname)
                     ElseIf SharedType = ShareFolderType.SHARES_VISIBLE Or SharedType = ShareFolderType.SHARES_HIDDEN Or SharedType = ShareFolderType.SHARES_VISIBLE_HIDDEN Then
                         ' Visible, hidden and visible-hidden all keep only entries whose type
-                        ' is exactly 0.
-                        If Share1.FShareType = 0 Then
+                        ' is exactly 0; a name ending in "$" marks a hidden share.
+                        If Share1.FShareType = 0 AndAlso (SharedType = ShareFolderType.SHARES_VISIBLE_HIDDEN OrElse (SharedType = ShareFolderType.SHARES_HIDDEN) = Share1.netname.EndsWith("$")) Then
                             ListOfShares.Add(Share1.netname)
                         End If
                     ElseIf (SharedType = ShareFolderType.SHARES_ADMIN) And (Share1.FShareType = -2147483648) Then
