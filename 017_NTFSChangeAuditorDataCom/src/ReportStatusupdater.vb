@@ -204,10 +204,11 @@ Public Class ReportStatusupdater
         Dim strSqlQuery As String
         strSqlQuery = ""
         Dim strDeleteQuery As String = String.Empty
+        Dim objADOConn As Object = Nothing
         Try
 
             If ADConnectionManager.BackEndDatabase = 0 Then
-                Dim objADOConn As Object = CreateObject("ADODB.Connection")
+                objADOConn = CreateObject("ADODB.Connection")
                 If mGlob.OpenConnection(objADOConn, MDBName) = True Then
                     Me.Invoke(Sub() ProcessStatus.OnProcessStatusUpdate(String.Format("Migrate data from '{0}' to '{1}' table. Please wait...", SourceTable, TargetTable)))
                     strDeleteQuery = GetSqlWhereQueryForInsert(ShareSettingsCollection)
@@ -238,6 +239,8 @@ Public Class ReportStatusupdater
 
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, ex.Message, mstrClassName, "MigrateEventsDataToEventsDumpsTable")
+        Finally
+            If Not (objADOConn Is Nothing) AndAlso objADOConn.State <> 0 Then objADOConn.Close()
         End Try
     End Sub
 
@@ -276,7 +279,7 @@ Public Class ReportStatusupdater
                         Dim arrUniqueUsers As String() = (From strUser In strShareNames.Split(CChar(","))).ToArray()
                         For Each strShare As String In arrUniqueUsers
                             strShare = strShare.TrimStart(CChar(vbLf))
-                            If (Me.EventID = "5140" Or Me.EventID = "5142" Or Me.EventID = "5144" Or Me.EventID = "5143") Then
+                            If (Me.EventID = "5140" Or Me.EventID = "5142" Or Me.EventID = "5144" Or Me.EventID = "5143" Or Me.EventID = "5140, 5142, 5143, 5144") Then
                                 If String.IsNullOrEmpty(strShareQuery) Then
                                     strShareQuery = "[Share Name] = " & mGlob.Quotes(strShare)
                                 Else
@@ -323,7 +326,7 @@ Public Class ReportStatusupdater
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     builderDateQuery.Append("([Change made on] >= #" & Me.FromDate.ToString(Globalization.CultureInfo.InvariantCulture) & "# AND [Change made on] < #" & Me.ToDate.AddDays(1).ToString(Globalization.CultureInfo.InvariantCulture) & "#)")
                 Else
-                    builderDateQuery.Append("([Change made on] >=" & mGlob.Quotes(Me.FromDate.ToString(Globalization.CultureInfo.InvariantCulture)) & " AND [Change made on] < DATEADD(second,1," & mGlob.Quotes(Me.ToDate.AddDays(1).ToString(Globalization.CultureInfo.InvariantCulture)) & "))")
+                    builderDateQuery.Append("([Change made on] >=" & mGlob.Quotes(Me.FromDate.ToString(Globalization.CultureInfo.InvariantCulture)) & " AND [Change made on] < " & mGlob.Quotes(Me.ToDate.AddDays(1).ToString(Globalization.CultureInfo.InvariantCulture)) & ")")
                 End If
 
                 If Me.EventID = "5140, 5142, 5143, 5144" Then
@@ -402,7 +405,7 @@ Public Class ReportStatusupdater
                         Dim arrUniqueUsers As String() = (From strUser In strShareNames.Split(CChar(","))).ToArray()
                         For Each strShare As String In arrUniqueUsers
                             strShare = strShare.TrimStart(CChar(vbLf))
-                            If (Me.EventID = "5140" Or Me.EventID = "5142" Or Me.EventID = "5144" Or Me.EventID = "5143") Then
+                            If (Me.EventID = "5140" Or Me.EventID = "5142" Or Me.EventID = "5144" Or Me.EventID = "5143" Or Me.EventID = "5140, 5142, 5143, 5144") Then
                                 If String.IsNullOrEmpty(strShareQuery) Then
                                     strShareQuery = "[Share Name] = " & mGlob.Quotes(strShare)
                                 Else
@@ -449,7 +452,7 @@ Public Class ReportStatusupdater
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     builderDateQuery.Append("([Change made on] >= #" & Me.FromDate.ToString(Globalization.CultureInfo.InvariantCulture) & "# AND [Change made on] < #" & Me.ToDate.AddDays(1).ToString(Globalization.CultureInfo.InvariantCulture) & "#)")
                 Else
-                    builderDateQuery.Append("([Change made on] >=" & mGlob.Quotes(Me.FromDate.ToString(Globalization.CultureInfo.InvariantCulture)) & " AND [Change made on] < DATEADD(second,1," & mGlob.Quotes(Me.ToDate.AddDays(1).ToString(Globalization.CultureInfo.InvariantCulture)) & "))")
+                    builderDateQuery.Append("([Change made on] >=" & mGlob.Quotes(Me.FromDate.ToString(Globalization.CultureInfo.InvariantCulture)) & " AND [Change made on] < " & mGlob.Quotes(Me.ToDate.AddDays(1).ToString(Globalization.CultureInfo.InvariantCulture)) & ")")
                 End If
 
                 If Me.EventID = "5140, 5142, 5143, 5144" Then
@@ -664,8 +667,8 @@ Public Class ReportStatusupdater
             mGlob.WriteToLog(Err.Number, ex.Message, mstrClassName, "CollectReportDataTable")
             Return Nothing
         Finally
-            If Not (objADOConn Is Nothing) Then objADOConn = Nothing
-            If Not (odbRecordsetAdapter Is Nothing) Then odbRecordsetAdapter = Nothing
+            If Not (objADOConn Is Nothing) Then objADOConn.Dispose() : objADOConn = Nothing
+            If Not (odbRecordsetAdapter Is Nothing) Then odbRecordsetAdapter.Dispose() : odbRecordsetAdapter = Nothing
 
         End Try
     End Function
