@@ -255,6 +255,7 @@ Partial Public Class DataHandler
 		Next 
 		Acre_Cat = Nothing
 		Anil_ADOXTable = Nothing
+		Acre_ADOConn.Close()
 		Acre_ADOConn = Nothing
 	End Function
 End Class
