@@ -30,6 +30,7 @@ Partial Public Class DataHandler
 		rs = CreateObject("ADODB.Connection")
 		' Jet 4.0 has no 64-bit provider, so this open only succeeds in a 32-bit process.
 		rs.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & sFile)
+		Try
 		If sType = "Manager Power Search" Then
 			If F_TableExists(sFile, "tblFolders-PowerSearch-Property") Then
 				If CheckFieldExists(sFile, "[tblFolders-PowerSearch-Property]", "[Share Path]") = False Then
@@ -56,8 +57,6 @@ Partial Public Class DataHandler
 				rs.execute("Create Table [tblFolderLevelsBR] ([TaskName] Text(255), [Folder Path] Text(255), ReportID Text(50), [Include Upto] YesNo, [Include OnlyOn] YesNo, [Include After] YesNo, [Include LeafNodes] YesNo, [Sub-Folder Levels] Integer, [Suffix Value] Text(3))", , CShort(128))
 			End If
 			
-			' Each branch closes its own connection before leaving the sub, so any new branch has
-			' to do the same.
 			rs.Close()
 			rs = Nothing
 			
@@ -206,7 +205,7 @@ Partial Public Class DataHandler
 			End If
 			
 			If F_TableExists(sFile, "tblManagerReplaceSelectedEntries") = False Then
-				rs.execute("Create Table [tblManagerReplaceSelectedEntries]  (TaskName Text(255), [User Name] Text(255), [Share Path] Text(255))", , CShort(128))
+				rs.execute("Create Table [tblManagerReplaceSelectedEntries]  (TaskName Text(255), [User Name] Text(255), [Share Path] Text(255), [Old Permissions] Text(255))", , CShort(128))
 			Else
 				If CheckFieldExists(sFile, "tblManagerReplaceSelectedEntries", "[Old Permissions]") = False Then
 					rs.execute("alter table tblManagerReplaceSelectedEntries Add [Old Permissions] Text(255)", , CShort(128))
@@ -307,7 +306,7 @@ Partial Public Class DataHandler
 				rs.execute("Create table [tblReportHostInputSettings] ([Domain Name] Text(255), [TaskName] Text(255), [Report Name] Text(55), [Host Input Option] Number, [Profile Name] Text(150), [Profile Type] Number)", , CShort(128))
 			End If
 			
-			If CheckFieldExists(sFile, "tblSchedules", "[Host Input Option]") = False Then
+			If F_TableExists(sFile, "tblSchedules") = True AndAlso CheckFieldExists(sFile, "tblSchedules", "[Host Input Option]") = False Then
 				rs.execute("ALTER TABLE tblSchedules ADD [Host Input Option] Number", , CShort(128))
 			End If
 			
@@ -323,6 +322,12 @@ Partial Public Class DataHandler
 			rs.Close()
 			rs = Nothing
 		End If
+		Finally
+			If rs IsNot Nothing Then
+				rs.Close()
+				rs = Nothing
+			End If
+		End Try
 	End Sub
 
 #End Region  'End of	Incorporate 1.1 
