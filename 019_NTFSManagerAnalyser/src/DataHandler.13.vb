@@ -17,6 +17,7 @@ Partial Public Class DataHandler
         ' database file. The Jet 4.0 provider is available only to 32-bit processes, so the host
         ' has to run as x86.
         DB.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Path)
+        Try
         ' The existence checks take the file path, not this open connection. Names that contain
         ' spaces or a slash, such as [Folder/File Path], need the brackets.
         If (F_TableExists(Path, "tblManagerCAPReports") = False) Then
@@ -264,6 +265,9 @@ Partial Public Class DataHandler
                 DB.execute("alter table tblReplaceSelectedEntries Add [Old Permissions] Text(255)", , 128)
             End If
         End If
+        Finally
+            DB.Close()
+        End Try
     End Sub
 
 End Class
