@@ -58,6 +58,7 @@ Partial Public Class DataHandler
         myRS = CreateObject("ADODB.Recordset")
         ' The table is read only to test whether it holds any rows.
         myRS.Open("Select * from tblPrimaryKeyList", RSObj, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic)
+        Try
         ' Both EOF and BOF are true only when the recordset has no rows. Defaults are therefore
         ' seeded once, into an empty table, and never merged into a table that already has rows.
         If myRS.EOF And myRS.bof Then
@@ -75,14 +76,16 @@ Partial Public Class DataHandler
             RSObj.execute("insert into tblPrimaryKeyList values ('List of permissions for files','Built-in','Folder/File Path','','','','','','','','','')", , 128S)
             RSObj.execute("insert into tblPrimaryKeyList values ('List of effective permissions for users and groups on folders','Built-in','Folder Path','Sub-Folders','Owner','User/Group Name','Type (Inherited & Explicit)','Effective Permissions','','','','')", , 128S)
             RSObj.execute("insert into tblPrimaryKeyList values ('List of effective permissions for users and groups on files','Built-in','Folder/File Path','','','','','','','','','')", , 128S)
-            RSObj.execute("insert into tblPrimaryKeyList values ('List of effective permissions for specific users and groups on folders','Built-in','Folder Path','Sub-Folders','Owner','User/Group Name','Type (Inherited & Explicit)','Effective Permissions','')", , 128S)
-            RSObj.execute("insert into tblPrimaryKeyList values ('List of effective permissions for specific users and groups on files','Built-in','Folder/File Path','Folder/File Name','Folder/File Type','Owner','User/Group Name','Type (Inherited & Explicit)','Effective Permissions')", , 128S)
+            RSObj.execute("insert into tblPrimaryKeyList values ('List of effective permissions for specific users and groups on folders','Built-in','Folder Path','Sub-Folders','Owner','User/Group Name','Type (Inherited & Explicit)','Effective Permissions','','','','')", , 128S)
+            RSObj.execute("insert into tblPrimaryKeyList values ('List of effective permissions for specific users and groups on files','Built-in','Folder/File Path','Folder/File Name','Folder/File Type','Owner','User/Group Name','Type (Inherited & Explicit)','Effective Permissions','','','')", , 128S)
             RSObj.execute("insert into tblPrimaryKeyList values ('List of Shares','Built-in','Domain/Server','Share Name','','','','','','','','')", , 128S)
             RSObj.execute("insert into tblPrimaryKeyList values ('List of Shares with permissions','Built-in','Domain/Server','Share Name','','','','','','','','')", , 128S)
             RSObj.execute("insert into tblPrimaryKeyList values ('List of printers','Built-in','Domain/Server','Printer Name','c','d','','','','','','')", , 128S)
         End If
+        Finally
         myRS.close()
         myRS = Nothing
+        End Try
     End Sub
     Public Sub MakeDefaultSQLTables(ByRef ObjSqlConnection As Object, ByVal stDBName As String)
         ' The three creates share one Try. If one fails, for example because the table already
@@ -124,6 +127,7 @@ Partial Public Class DataHandler
         Next
         Cat = Nothing
         Tbl = Nothing
+        ObjSqlConnection.Close()
         ObjSqlConnection = Nothing
     End Function
     Private Function FieldExists(ByVal RSObj As Object, ByRef stFieldName As String) As Boolean
@@ -143,6 +147,7 @@ Partial Public Class DataHandler
                 bValue = True
             End If
         End If
+        If RsObj1.state Then RsObj1.Close()
         FieldExists = bValue
     End Function
     Private Function SQLFieldExists(ByVal stDBName As String, ByRef stTblName As String, ByRef stFldName As String) As Boolean
@@ -159,6 +164,8 @@ Partial Public Class DataHandler
         Else
             SQLFieldExists = False
         End If
+        If Not ObjRecordSet Is Nothing AndAlso ObjRecordSet.State <> 0 Then ObjRecordSet.Close()
+        If Not ObjSqlConnection Is Nothing AndAlso ObjSqlConnection.State <> 0 Then ObjSqlConnection.Close()
         ObjSqlConnection = Nothing
         ObjRecordSet = Nothing
         Exit Function
