@@ -12,6 +12,7 @@ Partial Public Class DataHandler
         Dim hRs1 As Object = Nothing
         Dim sPrinter As String = ""
 
+        Try
         hConn = CreateObject("ADODB.Connection")
         hConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & sGDBPath)
         If hConn.State Then
@@ -49,7 +50,7 @@ Partial Public Class DataHandler
 
                         ' Keeps a printer from the copied rows so the default entries below can
                         ' reuse it; if no rows were copied, they get an empty printer.
-                        If ISEmpty(sPrinter) Then
+                        If ISEmpty(sPrinter) AndAlso Not IsDBNull(hRs("Printer").Value) Then
                             sPrinter = hRs("Printer").Value
                         End If
                         hRs.MoveNext()
@@ -82,6 +83,14 @@ Partial Public Class DataHandler
             End If
             hConn.Close()
         End If
+        Finally
+            If hRs1 IsNot Nothing AndAlso hRs1.State Then
+                If hRs1.EditMode <> 0 Then hRs1.CancelUpdate()
+                hRs1.Close()
+            End If
+            If hRs IsNot Nothing AndAlso hRs.State Then hRs.Close()
+            If hConn IsNot Nothing AndAlso hConn.State Then hConn.Close()
+        End Try
         hRs = Nothing
         hRs1 = Nothing
         hConn = Nothing
