@@ -70,6 +70,7 @@ Partial Public Class DataHandler
                                     Return bCheckSheduleSQLDB
                                 End If
                         End Select
+                        Call CloseDBConnectionEx(objJetEx)
                     End If
             End Select
 
@@ -398,7 +399,7 @@ Partial Public Class DataHandler
                                     ' Calls on an Object are late-bound and matched without
                                     ' regard to case, so execute reaches the same Execute
                                     ' method as the other calls.
-                                    GObj_DbCon.execute("alter table tblManagerSelectedApplyRules Add [ExportPermissions] nvarchar(3)", , 128S)
+                                    GObj_DbCon.execute("alter table [" & strTimeStampedName & "tblManagerSelectedApplyRules] Add [ExportPermissions] nvarchar(3)", , 128S)
                                 End If
                             Else
                                 GObj_DbCon.Execute("Create Table [" & strTimeStampedName & "tblManagerSelectedApplyRules]    ([TaskName] nvarchar(255), [ResetAllAccountMode] nvarchar(3), [ResetExistAccountMode] nvarchar(3), [ModifyExistAccountMode] nvarchar(3), [RemoveExplicitAccount] nvarchar(3), [IncludeDescendants] nvarchar(3), [ExportPermissions] nvarchar(3), [AllowInheritance] nvarchar(3), [CopyInheritance] nvarchar(3), [RemoveInheritance] nvarchar(3))", , 128S)
