@@ -93,9 +93,8 @@ Partial Public Class DataHandler
                                         ' fresh Filter-group build, so an existing database and a
                                         ' new one receive the same column adjustments.
                                         Call New NTFSAuditorManager.DataHandler().AlterFilterTable(lObj_ADOCn, lstr_TableName)
-                                        ' lObj_ADOCn is closed here because neither the Catch
-                                        ' block nor the final CloseDBConnectionEx touches it, and
-                                        ' Exit Function skips the final close anyway.
+                                        ' lObj_ADOCn is closed here because Exit Function skips
+                                        ' the close that follows this block.
                                         lObj_ADOCn.Close()
                                         lObj_ADOCn = Nothing
                                         ' Leaves with True, the database-exists result, after the
@@ -109,6 +108,9 @@ Partial Public Class DataHandler
                     End If
 
             End Select
+
+            CloseDBConnectionEx(lObj_ADOCn)
+            lObj_ADOCn = Nothing
 
             ' A missing database is created only here, before the connection below is opened to
             ' it. A resource that matches no Case still gets its database created.
@@ -525,12 +527,12 @@ Partial Public Class DataHandler
                             'tblSelectedApplyRules contains the names of apply rules relative to Report Name
                             lObj_DBCommand.Execute("Create Table  [" & lstr_TableName & "tblManagerSelectedApplyRules]    ([TaskName] nvarchar(255), [ResetAllAccountMode] nvarchar(3), [ResetExistAccountMode] nvarchar(3), [ModifyExistAccountMode] nvarchar(3), [RemoveExplicitAccount] nvarchar(3), [IncludeDescendants] nvarchar(3), [ExportPermissions] nvarchar(3), [AllowInheritance] nvarchar(3), [CopyInheritance] nvarchar(3), [RemoveInheritance] nvarchar(3))", , adExecuteNoRecords)
 
-                            ' The Revoke Manager tables below repeat the Filter-group definitions
-                            ' unchanged, with ReportID second, unlike the Manager lists just
+                            ' The Revoke Manager tables below repeat the Filter-group layout,
+                            ' with ReportID second, unlike the Manager lists just
                             ' above.
                             lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblRevokeManageroptions] ([TaskName] nvarchar(255),[RevokeAllAccount] nvarchar(3),[RevokeSelectedAccount] nvarchar(3),[RevokeAllAccountsoption] nvarchar(3),[RevokeSelectedAccountsoption] nvarchar(3),[RevokeAllpermissions] nvarchar(3),[RevokeSelectedpermissions] nvarchar(3),[ExactPermissionMode] nvarchar(3),[RevokeOrphanedAccount] nvarchar(3))", , adExecuteNoRecords)
                             lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblRevokeManagerOrphanedSIDs] ([TaskName] nvarchar(255), [SID] nvarchar(255))", , adExecuteNoRecords)
-                            lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblRevokeManagerSharedFoldersList] ([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Integer, [Include subFolders] YesNo,  [Include Files] YesNo, [DomainName] nvarchar(255))", , adExecuteNoRecords)
+                            lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblRevokeManagerSharedFoldersList] ([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Integer, [Include subFolders] bit,  [Include Files] bit, [DomainName] nvarchar(255))", , adExecuteNoRecords)
                             lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblRevokeManagerAccountsList]        ([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Account Name] nvarchar(255))", , adExecuteNoRecords)
                             lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblRevokeManagerPermissions]        ([TaskName] nvarchar(255),  [Permissions] nvarchar(255))", , adExecuteNoRecords)
                             lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblRevokeManagerAceTypes]    ([TaskName] nvarchar(255), [Name] nvarchar(25))", , adExecuteNoRecords)
@@ -592,7 +594,7 @@ Partial Public Class DataHandler
                             lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblManagerSelectedApplyRules]    ([TaskName] nvarchar(255), [ResetAllAccountMode] nvarchar(3), [ResetExistAccountMode] nvarchar(3), [ModifyExistAccountMode] nvarchar(3), [RemoveExplicitAccount] nvarchar(3), [IncludeDescendants] nvarchar(3), [ExportPermissions] nvarchar(3) , [AllowInheritance] nvarchar(3), [CopyInheritance] nvarchar(3), [RemoveInheritance] nvarchar(3))", , adExecuteNoRecords)
                             lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblRevokeManageroptions] ([TaskName] nvarchar(255),[RevokeAllAccount] nvarchar(3),[RevokeSelectedAccount] nvarchar(3),[RevokeAllAccountsoption] nvarchar(3),[RevokeSelectedAccountsoption] nvarchar(3),[RevokeAllpermissions] nvarchar(3),[RevokeSelectedpermissions] nvarchar(3),[ExactPermissionMode] nvarchar(3),[RevokeOrphanedAccount] nvarchar(3))", , adExecuteNoRecords)
                             lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblRevokeManagerOrphanedSIDs] ([TaskName] nvarchar(255), [SID] nvarchar(255))", , adExecuteNoRecords)
-                            lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblRevokeManagerSharedFoldersList] ([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Integer, [Include subFolders] YesNo,  [Include Files] YesNo, [DomainName] nvarchar(255))", , adExecuteNoRecords)
+                            lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblRevokeManagerSharedFoldersList] ([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Integer, [Include subFolders] bit,  [Include Files] bit, [DomainName] nvarchar(255))", , adExecuteNoRecords)
                             lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblRevokeManagerAccountsList]        ([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Account Name] nvarchar(255))", , adExecuteNoRecords)
                             lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblRevokeManagerPermissions]        ([TaskName] nvarchar(255),  [Permissions] nvarchar(255))", , adExecuteNoRecords)
                             lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblRevokeManagerAceTypes]    ([TaskName] nvarchar(255), [Name] nvarchar(25))", , adExecuteNoRecords)
@@ -649,7 +651,7 @@ Partial Public Class DataHandler
                             lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblManagerSelectedApplyRules]    ([TaskName] nvarchar(255), [ResetAllAccountMode] nvarchar(3), [ResetExistAccountMode] nvarchar(3), [ModifyExistAccountMode] nvarchar(3), [RemoveExplicitAccount] nvarchar(3), [IncludeDescendants] nvarchar(3), [ExportPermissions] nvarchar(3), [AllowInheritance] nvarchar(3), [CopyInheritance] nvarchar(3), [RemoveInheritance] nvarchar(3))", , adExecuteNoRecords)
                             lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblRevokeManageroptions] ([TaskName] nvarchar(255),[RevokeAllAccount] nvarchar(3),[RevokeSelectedAccount] nvarchar(3),[RevokeAllAccountsoption] nvarchar(3),[RevokeSelectedAccountsoption] nvarchar(3),[RevokeAllpermissions] nvarchar(3),[RevokeSelectedpermissions] nvarchar(3),[ExactPermissionMode] nvarchar(3),[RevokeOrphanedAccount] nvarchar(3))", , adExecuteNoRecords)
                             lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblRevokeManagerOrphanedSIDs] ([TaskName] nvarchar(255), [SID] nvarchar(255))", , adExecuteNoRecords)
-                            lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblRevokeManagerSharedFoldersList] ([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Integer, [Include subFolders] YesNo,  [Include Files] YesNo, [DomainName] nvarchar(255))", , adExecuteNoRecords)
+                            lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblRevokeManagerSharedFoldersList] ([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Integer, [Include subFolders] bit,  [Include Files] bit, [DomainName] nvarchar(255))", , adExecuteNoRecords)
                             lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblRevokeManagerAccountsList]        ([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Account Name] nvarchar(255))", , adExecuteNoRecords)
                             lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblRevokeManagerPermissions]        ([TaskName] nvarchar(255),  [Permissions] nvarchar(255))", , adExecuteNoRecords)
                             lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblRevokeManagerAceTypes]    ([TaskName] nvarchar(255), [Name] nvarchar(25))", , adExecuteNoRecords)
@@ -695,7 +697,7 @@ Partial Public Class DataHandler
                             ' tblRevokeManageroptions: RevokeOrphanedAccount is not stored here.
                             lObj_DBCommand.execute("Create Table [" & lstr_TableName & "tblRevokeoptions] ([TaskName] nvarchar(255),[RevokeAllAccount] nvarchar(3),[RevokeSelectedAccount] nvarchar(3) ,[RevokeAllAccountsoption] nvarchar(3) ,[RevokeSelectedAccountsoption] nvarchar(3) ,[RevokeAllpermissions] nvarchar(3),[RevokeSelectedpermissions] nvarchar(3),[ExactPermissionMode] nvarchar(3))", , adExecuteNoRecords)
                             'tblRevokeSharedFoldersList contains Folder Path, Folder Level, Include subFolders relative to report ID and report name
-                            lObj_DBCommand.execute("Create Table [" & lstr_TableName & "tblRevokeSharedFoldersList] ([TaskName] nvarchar(255), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Int, [Include subFolders] bit, [Include Files] YesNo, ReportID nvarchar(50),[DomainName] nvarchar(255))", , adExecuteNoRecords)
+                            lObj_DBCommand.execute("Create Table [" & lstr_TableName & "tblRevokeSharedFoldersList] ([TaskName] nvarchar(255), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Int, [Include subFolders] bit, [Include Files] bit, ReportID nvarchar(50),[DomainName] nvarchar(255))", , adExecuteNoRecords)
                             ''tblRevokeAccountsList contains Account Name  relative to report ID and report name
                             lObj_DBCommand.execute("Create Table [" & lstr_TableName & "tblRevokeAccountsList]        ([TaskName] nvarchar(255), ServerName nvarchar(255),  [Account Name] nvarchar(255), ReportID nvarchar(50))", , adExecuteNoRecords)
                             '' tblRevokeReportHostInputSettings table contains Profile Input details of a task
@@ -735,9 +737,9 @@ Partial Public Class DataHandler
                             lObj_DBCommand.execute("Create table [" & lstr_TableName & "tblCopyReportHostInputSettings] ([TaskName] nvarchar(255),[Domain Name] nvarchar(255), [Report Name] nvarchar(55), [Host Input Option] integer, [Profile Name] nvarchar(150), [Profile Type] integer)", , adExecuteNoRecords)
 
                             'tblCopyTargetFoldersList contains Folder Path, Folder Level, Include subFolders relative to report ID and report name
-                            lObj_DBCommand.execute("Create Table [" & lstr_TableName & "tblCopyTargetFoldersList] ([TaskName] nvarchar(255), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Integer, [Include subFolders] YesNo, ReportID nvarchar(50),[DomainName] nvarchar(255))", , adExecuteNoRecords)
+                            lObj_DBCommand.execute("Create Table [" & lstr_TableName & "tblCopyTargetFoldersList] ([TaskName] nvarchar(255), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Integer, [Include subFolders] bit, ReportID nvarchar(50),[DomainName] nvarchar(255))", , adExecuteNoRecords)
                             'tblCopySelectedAccounts  store the user selected accounts
-                            lObj_DBCommand.execute("Create Table [" & lstr_TableName & "tblCopySelectedAccounts] ([TaskName] nvarchar(255), [Account Name] nvarchar(255), [Access Type] nvarchar(20), [Rights] nvarchar(255), [IsInherited] nvarchar(50), [ApplyTo] nvarchar(50), [AccountSID] Text(255),[IFlg] Text(50),[PFlg] Text(50))", , adExecuteNoRecords)
+                            lObj_DBCommand.execute("Create Table [" & lstr_TableName & "tblCopySelectedAccounts] ([TaskName] nvarchar(255), [Account Name] nvarchar(255), [Access Type] nvarchar(20), [Rights] nvarchar(255), [IsInherited] nvarchar(50), [ApplyTo] nvarchar(50), [AccountSID] nvarchar(255),[IFlg] nvarchar(50),[PFlg] nvarchar(50))", , adExecuteNoRecords)
                             'tblCopyCheckedAccounts stores the accounts which are checked on Existing Accounts Treeview control.
                             lObj_DBCommand.execute("Create Table [" & lstr_TableName & "tblCopyCheckedAccounts] ([TaskName] nvarchar(255), [Account Name] nvarchar(255), [Access Type] nvarchar(20), [Rights] nvarchar(255), [IsInherited] nvarchar(50), [ApplyTo] nvarchar(50), [Index] Integer, [ReportID] nvarchar(50))", , adExecuteNoRecords)
                             'tblReplaceoptions holds the Replace advance options
@@ -745,15 +747,15 @@ Partial Public Class DataHandler
 
 
                             'tblReplaceSharedFoldersList contains Folder Path, Folder Level, Include subFolders relative to report ID and report name
-                            lObj_DBCommand.execute("Create Table [" & lstr_TableName & "tblReplaceSharedFoldersList] ([TaskName] nvarchar(255), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Int, [Include subFolders] bit, [Include Files] YesNo, ReportID nvarchar(50),[DomainName] nvarchar(255))", , adExecuteNoRecords)
+                            lObj_DBCommand.execute("Create Table [" & lstr_TableName & "tblReplaceSharedFoldersList] ([TaskName] nvarchar(255), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Int, [Include subFolders] bit, [Include Files] bit, ReportID nvarchar(50),[DomainName] nvarchar(255))", , adExecuteNoRecords)
                             'tblReplaceAccountsList contains Account Name relative to report ID and report name
                             lObj_DBCommand.execute("Create Table [" & lstr_TableName & "tblReplaceAccountsList]        ([TaskName] nvarchar(255), ServerName nvarchar(255),  [Account Name] nvarchar(255), ReportID nvarchar(50))", , adExecuteNoRecords)
                             'tblReplaceUserAccountsList contains User Account Name relative to report ID and report name
                             lObj_DBCommand.execute("Create Table [" & lstr_TableName & "tblReplaceUserAccountsList]        ([TaskName] nvarchar(255), ServerName nvarchar(255),  [Account Name] nvarchar(255), ReportID nvarchar(50))", , adExecuteNoRecords)
                             ' tblReplaceReportHostInputSettings table contains Profile Input details of a task
-                            lObj_DBCommand.execute("Create table [" & lstr_TableName & "tblReplaceReportHostInputSettings] ([TaskName] nvarchar(255),[Domain Name] nvarchar(255), [Report Name] nvarchar(55), [Host Input Option] Number, [Profile Name] nvarchar(150), [Profile Type] Number)", , adExecuteNoRecords)
+                            lObj_DBCommand.execute("Create table [" & lstr_TableName & "tblReplaceReportHostInputSettings] ([TaskName] nvarchar(255),[Domain Name] nvarchar(255), [Report Name] nvarchar(55), [Host Input Option] Integer, [Profile Name] nvarchar(150), [Profile Type] Integer)", , adExecuteNoRecords)
                             'tblReplaceHostsListForObjectEnum contains Host Name,Report Name,Enum Object Type 
-                            lObj_DBCommand.execute("Create Table [" & lstr_TableName & "tblReplaceHostsListForObjectEnum]     ([TaskName] nvarchar(255), [Host Name] nvarchar(255), [Report Name] nvarchar(50), [Enum Object Type] nvarchar(40),[HostOption] Number,[ProfileName] nvarchar(255))", , adExecuteNoRecords)
+                            lObj_DBCommand.execute("Create Table [" & lstr_TableName & "tblReplaceHostsListForObjectEnum]     ([TaskName] nvarchar(255), [Host Name] nvarchar(255), [Report Name] nvarchar(50), [Enum Object Type] nvarchar(40),[HostOption] Integer,[ProfileName] nvarchar(255))", , adExecuteNoRecords)
                             'tblReplaceSelectedAcetypes contains Name of the Selected AceTypes relative to Report Name
                             lObj_DBCommand.execute("Create Table [" & lstr_TableName & "tblReplaceSelectedAceTypes]    ([TaskName] nvarchar(255), [Name] nvarchar(25))", , adExecuteNoRecords)
                             'tblReplaceSelectedApplyontoOption contains Name of the Selected ApplyontoOption relative to Report Name
@@ -763,7 +765,7 @@ Partial Public Class DataHandler
                             ' tblReplaceSearchReports contains the information abouth Replace report parameters.
                             lObj_DBCommand.Execute("Create Table [" & lstr_TableName & "tblReplaceSearchReports]    ([TaskName] nvarchar(255), [Description] nvarchar(255),[Type] nvarchar(5),[UserProfile] nvarchar(255),[User] nvarchar(5),[ShareProfile] nvarchar(255),[LocalGroup] nvarchar(5),[GlobalGroup] nvarchar(5))", , adExecuteNoRecords)
                             'tblAccountEnumerationInfo holds the information about the Acocunts Region if Account enumeration is enabled
-                            lObj_DBCommand.execute("Create Table [" & lstr_TableName & "tblReplaceAccountEnumerationInfo]([TaskName] nvarchar(255),[DCDomainName] nvarchar(255), [DCServerName] nvarchar(255),[DCOption] Number,[WkDomainName] nvarchar(255), [WkServerName] nvarchar(255),[WkOption] Number)", , adExecuteNoRecords)
+                            lObj_DBCommand.execute("Create Table [" & lstr_TableName & "tblReplaceAccountEnumerationInfo]([TaskName] nvarchar(255),[DCDomainName] nvarchar(255), [DCServerName] nvarchar(255),[DCOption] Integer,[WkDomainName] nvarchar(255), [WkServerName] nvarchar(255),[WkOption] Integer)", , adExecuteNoRecords)
                             'tblReplaceLevels contains the folder level options of a replace task
                             lObj_DBCommand.execute("Create Table [" & lstr_TableName & "tblReplaceLevels]   ([TaskName] nvarchar(255),[ReplaceUpto] nvarchar(3),[ReplaceOnlyon] nvarchar(3),[ReplaceAfter] nvarchar(3),[ReplaceLeafnodes] nvarchar(3),[SubFolderLevel] Integer,[ReplaceSuffix] nvarchar(3))", , adExecuteNoRecords)
                             ' Each start string is stored on the same row as its end string, keyed
@@ -776,7 +778,7 @@ Partial Public Class DataHandler
                         If Not ResourceTableExistsSQL(lObj_DBCommand, lstr_TableName) Then
 
                             'Column Names of tblViewReport table
-                            lObj_DBCommand.execute("Create Table [" & lstr_TableName & "tblViewReport] ([TaskName] Text(255), [Account Name] Text(255), [Date] Text(50), [Share Path] Text(255),[Permissions] Text(255),[AccessType] Text(255),[ApplyOnTo] Text(255), [Action Performed] Text(255), [Task Status] Text(255))", , adExecuteNoRecords)
+                            lObj_DBCommand.execute("Create Table [" & lstr_TableName & "tblViewReport] ([TaskName] nvarchar(255), [Account Name] nvarchar(255), [Date] nvarchar(50), [Share Path] nvarchar(255),[Permissions] nvarchar(255),[AccessType] nvarchar(255),[ApplyOnTo] nvarchar(255), [Action Performed] nvarchar(255), [Task Status] nvarchar(255))", , adExecuteNoRecords)
 
                         End If
 
@@ -798,6 +800,7 @@ Partial Public Class DataHandler
             ' Closing here covers a failure after the open. If the failure came earlier, the
             ' holder is still Nothing from the start of the method.
             CloseDBConnectionEx(lObj_DBCommand)
+            CloseDBConnectionEx(lObj_ADOCn)
         End Try
 
 
