@@ -51,13 +51,21 @@ Partial Public Class DataHandler
 
     ' this function makes the initial tables in the SQL database
     Public Sub MakeDefaultSQLTablesWithRes(ByRef ObjSqlConnection As Object, ByVal stDBName As String, ByVal strResourceName As String)
-        ' The three creates share one Try. If one fails, for example because tblError already
-        ' exists, the later tables are not created and the error is only logged.
+        ' Each create has its own Try. If one fails, for example because tblError already
+        ' exists, the error is logged and the later tables are still created.
         Try
             ' the error table
             ObjSqlConnection.Execute("Create Table [" & strResourceName & "tblError]  (Src nvarchar(255), ReportName nvarchar(255), ErrorNumber bigint, ErrorItemName nvarchar(255), ErrorMessage nvarchar(max))", , 128)
+        Catch e As Exception
+            mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "MakeDefaultSQLTablesWithRes")
+        End Try
+        Try
             ' the status table
             ObjSqlConnection.Execute("Create Table [" & strResourceName & "tblStatus] (Src nvarchar(255), ReportName nvarchar(255), ReportStatus nvarchar(2),[ReportDate] nvarchar(100))", , 128)
+        Catch e As Exception
+            mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "MakeDefaultSQLTablesWithRes")
+        End Try
+        Try
             'The Comparison Table.
             ObjSqlConnection.Execute("Create Table [" & strResourceName & "tblComparison] (Category nvarchar(255), Property nvarchar(255), Value1 nvarchar(max), Value2 nvarchar(max), Value3 nvarchar(max), Value4 nvarchar(max), Value5 nvarchar(max), Value6 nvarchar(max), Sno Integer)", , 128)
         Catch e As Exception
@@ -158,6 +166,7 @@ Partial Public Class DataHandler
                 ElseIf RSchk("FldCount").Value > 0 Then
                     ResourceTableExistsSQL = True
                 End If
+                RSchk.Close()
             End If
         Catch e As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "ResourceTableExistsSQL")
