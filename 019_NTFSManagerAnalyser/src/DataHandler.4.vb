@@ -126,16 +126,16 @@ Partial Public Class DataHandler
         Adhoc_Err = False
         bIsCalledFrommgr = False
 
-        Dim strMainDB As String = String.Empty
+        Dim strMainDB As String = If(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, String.Empty, "MainDB")
         If bClearDomains Then
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 mGlob.Zap("tblDomains", DbName("DomainList"), "")
                 mGlob.Zap("tblServers", DbName("DomainList"), "")
             Else
-                ' The prefix becomes part of the table name, giving [MAIN_DBtblDomains]; for
+                ' The prefix becomes part of the table name, giving [MainDBtblDomains]; for
                 ' Access it stays empty, giving [tblDomains].
-                strMainDB = "MAIN_DB"
+                strMainDB = "MainDB"
                 mGlob.ZapSQLTable("[" & strMainDB & "tblDomains]", SingleSQLDbName("DomainList"), "")
                 mGlob.ZapSQLTable("[" & strMainDB & "tblServers]", SingleSQLDbName("DomainList"), "")
             End If
