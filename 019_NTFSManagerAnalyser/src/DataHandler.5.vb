@@ -61,6 +61,7 @@ Partial Public Class DataHandler
                                 Exit Function
                             End If
                     End Select
+                    lobj_DAO.Close()
 
                 End If
         End Select
@@ -86,6 +87,7 @@ Partial Public Class DataHandler
                 ' because a ViewReport file can get this table from either place. 128S is the ADO
                 ' adExecuteNoRecords option, so no recordset is returned.
                 lobj_DAO.execute("Create Table [tblCAPHistory] ([TaskName] Memo, [Date] Date, [Share Path] Memo,[Policy Name] TEXT(255), [Action Performed] Memo, [Task Status] Memo)", , 128S)
+                lobj_DAO.Close()
             End If
             ' Every resource on this branch leaves with False, including the two that may have had
             ' tables added.
