@@ -48,7 +48,7 @@ Partial Public Class DataHandler
                 lshtfileid = FreeFile()
                 FileOpen(lshtfileid, lstrFilePath, OpenMode.Append, OpenAccess.Default)
                 If q Then
-                    PrintLine(lshtfileid, "   <br><br><font <font style='width:98%;background-color:#ffeee0;text-align:center'>End of report</font>")
+                    PrintLine(lshtfileid, "   <br><br><font style='width:98%;background-color:#ffeee0;text-align:center'>End of report</font>")
                 Else
                     PrintLine(lshtfileid, "   <br/><br/><Font Color='Red'>Error in collecting data for all selected items.</Font>")
                 End If
@@ -82,6 +82,7 @@ Partial Public Class DataHandler
 
 
 ErrHandler:
+        If lshtfileid <> 0 Then FileClose(lshtfileid)
         Exit Function
 
     End Function
@@ -166,7 +167,7 @@ ErrHandler:
 
 ' The normal path also falls through here, so the connection is closed either way.
 ErrHandler:
-        If LobjDB.State Then
+        If Not LobjDB Is Nothing AndAlso LobjDB.State Then
 
             LobjDB.Close()
         End If
@@ -215,6 +216,7 @@ ErrHandler1:
         Exit Function
 
 ErrHandler:
+        If shttextfileid <> 0 Then FileClose(shttextfileid)
         OpenText = False
 
     End Function
@@ -256,6 +258,7 @@ ErrHandler:
         Exit Function
 
 ErrHandler:
+        If shttextfileid <> 0 Then FileClose(shttextfileid)
         OpenHTML = False
 
     End Function
@@ -286,6 +289,7 @@ ErrHandler:
 
         Exit Function
 ErrHandler:
+        If shttextfileid <> 0 Then FileClose(shttextfileid)
         OpenXML = False
 
     End Function
