@@ -82,6 +82,7 @@ Partial Public Class DataHandler
       rs.Open("Select * from [" & str_fileName & str_ExportType & "]", cnn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
       If Err.Number Then
             MsgBox(Err.Description)
+         cnn.Close
          Exit Function
       End If
 
