@@ -157,7 +157,7 @@ DisplayTab_Error:
             ' 0 and 1 are mGlob.CursorTypeEnum.adOpenForwardOnly and adLockReadOnly, so each pass reads its rows once,
             ' in order.
             TaskRecordSet.Open("Select [TaskName], [Domain Name], [Option Number] from " & Sourcedatabase & " Where [TaskName] = " & Quotes("summary") & " And [Option Number] = " & 0, ConnectRs, 0, 1)
-            While Not TaskRecordSet.EOF
+            While TaskRecordSet.State <> 0 AndAlso Not TaskRecordSet.EOF
                 ' Summary rows with option 0 are always copied without a TaskName, whatever the
                 ' schedule table holds.
                 sConnection = sInsertQuery & ") Values(" & Quotes(TaskRecordSet("Domain Name").Value) & ", " & CStr(0) & ", " & Quotes("Domains-Summary") & ")"
@@ -170,7 +170,7 @@ DisplayTab_Error:
             ' checked against the same Standard "summary" schedule.
             bDomainExist = HasData("Select [TaskName] from tblScheduleMain where [TaskName] = " & Quotes("summary") & " And [TaskType] = " & Quotes("Standard"), m_sWorkingPath)
             TaskRecordSet.Open("Select [TaskName], [Domain Name], [Option Number] from " & Sourcedatabase & " Where [TaskName] = " & Quotes("summary") & " And [Option Number] = " & 1, ConnectRs, 0, 1)
-            While Not TaskRecordSet.EOF
+            While TaskRecordSet.State <> 0 AndAlso Not TaskRecordSet.EOF
                 'Check TaskName Of Summary
                 'If data exists in tblDomSummaryHostsList 
                 'Then alone insert Existing domains in TaskRecordSet Based on the TaskName of summary
@@ -198,7 +198,7 @@ DisplayTab_Error:
             'Close the recordset
             TaskRecordSet.Close()
             TaskRecordSet.Open("Select [TaskName], [Domain Name], [Option Number] from " & Sourcedatabase & " Where [TaskName] <> " & Quotes("summary"), ConnectRs, 0, 1)
-            While Not TaskRecordSet.EOF
+            While TaskRecordSet.State <> 0 AndAlso Not TaskRecordSet.EOF
                 ' Rows of a non-summary task are copied only while that task is still in
                 ' tblScheduleMain. Rows of other tasks are left behind.
                 If HasData("Select [TaskName] from tblScheduleMain where [TaskName] = " & Quotes(TaskRecordSet("TaskName").Value), m_sWorkingPath) Then
@@ -234,6 +234,7 @@ MoveDomainScanSettingsToNewTable_Error:
         'Open connection
         ConnectRs = CreateObject("ADODB.Connection")
         ConnectRs.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & m_sWorkingPath)
+        Try
         If ConnectRs.State Then
             TaskRecordSet = CreateObject("ADODB.Recordset")
             sInsertQuery = "Insert into " & sDestination & "([Domain Name], [Host Name], [Report Name]"
@@ -264,6 +265,10 @@ MoveDomainScanSettingsToNewTable_Error:
             End If
             ConnectRs.Close()
         End If
+        Finally
+            If TaskRecordSet IsNot Nothing AndAlso TaskRecordSet.State <> 0 Then TaskRecordSet.Close()
+            If ConnectRs.State <> 0 Then ConnectRs.Close()
+        End Try
         TaskRecordSet = Nothing
         ConnectRs = Nothing
     End Sub
