@@ -76,7 +76,6 @@ Partial Public Class DataHandler
                         Serversrec.MoveNext()
                     End While
                     Serversrec.Close()
-                    Domainsres.Close()
                 End If
 
                 ' Rows with a null Option fail the SQL <> comparison, so they are left out here
@@ -115,7 +114,12 @@ Partial Public Class DataHandler
                                     GenerateServerFiles(strRlevel)
                                 End If
 
-                                If Not OpenDBConnectionEx(Serversres, SingleSQLDbName("ServerList")) Then Exit Sub
+                                If Not OpenDBConnectionEx(Serversres, SingleSQLDbName("ServerList")) Then
+                                    Serversrec.Close()
+                                    rsSchedules.Close()
+                                    Domainsres.Close()
+                                    Exit Sub
+                                End If
 
                                 If Serversres.State Then
                                     OpenRecordsetEx(Serversres, rsServers, "Select * from [" & GroupName & "tblServers] where [Domain Name]= " & mGlob.Quotes(strRlevel))
@@ -160,7 +164,14 @@ Partial Public Class DataHandler
 
                 rsSchedules.Close()
             End If
+            Domainsres.Close()
         Catch ex As Exception
+            CloseRecordsetEx(rsServers)
+            CloseRecordsetEx(Serversrec)
+            CloseRecordsetEx(Domainsrec)
+            CloseDBConnectionEx(Serversres)
+            CloseDBConnectionEx(Domainsres)
+            CloseDBConnectionEx(rsSchedules)
             Serversrec = Nothing
             rsServers = Nothing
             rsSchedules = Nothing
