@@ -229,10 +229,10 @@ Public Class PermissionAnalyser
     End Property
     Public Property PermissionReportFolderProcessingTexbox_TaskScheduler() As TextBox
         Get
-            Return m_PermissionReportTexbox_TaskScheduler
+            Return m_TextBox_TaskScheduler
         End Get
         Set(ByVal value As TextBox)
-            m_PermissionReportTexbox_TaskScheduler = value
+            m_TextBox_TaskScheduler = value
         End Set
     End Property
     Public Property PermissionReportFolderTexbox() As RichTextBox
@@ -826,6 +826,12 @@ Public Class PermissionAnalyser
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "GrantRules")
+            Me.ErrorDescription.Add(ex.Message)
+            Me.objSelectionInfo.IsErrorFreeStatus = False
+            Me.objSelectionInfo.ErrorDescription = Me.ErrorDescription
+            If objProcessingDlg IsNot Nothing Then
+                objProcessingDlg.CloseDialog()
+            End If
         End Try
     End Sub
     Public Sub CopyAccountRules()
@@ -1290,7 +1296,7 @@ Public Class PermissionAnalyser
                         Else
                             objNTFSPermissionManager.UpdateBasicAllowpermissiononAccount()
                         End If
-                    Else
+                    ElseIf Me.SpecialBasicAllowper = False Then
                         objNTFSPermissionManager.RemoveBasicEmptyAllowRightsAccount()
                     End If
 
@@ -1314,7 +1320,7 @@ Public Class PermissionAnalyser
             Me.objSelectionInfo.IsErrorFreeStatus = objNTFSPermissionManager.IsErrorFreeStatus
             Me.objSelectionInfo.ErrorDescription = objNTFSPermissionManager.ErrorDescription
             objProcessingDlg.CloseDialog()
-            objNTFSPermissionManager = Nothing
+            objNTFSPermissionManager = New PermissionManager
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "Updatepermissions")
         End Try
@@ -1820,6 +1826,11 @@ Public Class PermissionAnalyser
 
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "GrantRulesTaskScheduler")
+            Me.IsErrorFreeStatus = False
+            Me.ErrorDescription.Add(ex.Message)
+            If objProcessingDlg IsNot Nothing Then
+                objProcessingDlg.CloseDialog()
+            End If
         End Try
     End Sub
 
