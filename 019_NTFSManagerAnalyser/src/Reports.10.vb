@@ -77,7 +77,7 @@ Partial Public Class Reports
                                 ' A source that already has a status row for this report and group
                                 ' is skipped, so a run collects only the sources that have no
                                 ' status row yet.
-                                If HasData("Select ReportStatus from tblStatus Where Src=" & Quotes(servers(sourceIndex)) & "And ReportName Like " & Quotes(reportId & "%" & groups(groupIndex) & "%"), .DbName(".")) = False Then
+                                If HasData("Select ReportStatus from tblStatus Where Src=" & Quotes(servers(sourceIndex)) & " And ReportName = " & Quotes(reportId & "-" & groups(groupIndex)), .DbName(".")) = False Then
                                     serverCount = serverCount + 1
                                     ' The array is sized one element larger than the count, so it
                                     ' always ends in an empty slot. The blank check when adding
@@ -121,7 +121,7 @@ Partial Public Class Reports
                         domainCount = 0
                         For sourceIndex = 0 To UBound(domains)
                             If Trim$(domains(sourceIndex)) <> "" Then
-                                If HasData("Select ReportStatus from tblStatus Where Src=" & Quotes(domains(sourceIndex)) & "And ReportName Like " & Quotes(reportId & "%" & groups(groupIndex) & "%"), .DbName(".")) = False Then
+                                If HasData("Select ReportStatus from tblStatus Where Src=" & Quotes(domains(sourceIndex)) & " And ReportName = " & Quotes(reportId & "-" & groups(groupIndex)), .DbName(".")) = False Then
                                     domainCount = domainCount + 1
                                     ReDim Preserve domainList(domainCount)
                                     domainList(domainCount - 1) = domains(sourceIndex)
