@@ -165,7 +165,11 @@ Partial Public Class Reports
                         ' connection come back. If this fails the method leaves before reporting
                         ' or writing status.
                         If Not GetSQLRecordSet(PermissionManagerDBCon, RsPermTable, NTFS_AUDITOR & "-" & My.Computer.Name, "Select * from " & TableNames(0) & " Where 1=2") Then Exit Sub
-                        If Not GetSQLRecordSet(PermissionManagerDBCon, RsCommonTable, NTFS_AUDITOR & "-" & My.Computer.Name, "Select * from " & TableNames(1) & " Where 1=2") Then Exit Sub
+                        If Not GetSQLRecordSet(PermissionManagerDBCon, RsCommonTable, NTFS_AUDITOR & "-" & My.Computer.Name, "Select * from " & TableNames(1) & " Where 1=2") Then
+                            Call CloseRecordsetEx(RsPermTable)
+                            Call CloseDBConnectionEx(PermissionManagerDBCon)
+                            Exit Sub
+                        End If
                     ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     End If
                 End If
