@@ -52,16 +52,15 @@ Partial Public Class Reports
                                 " And ( OSType in (select name from tblReportConfig where name is not null)" & _
                                 " or OSType like 'Error%')"
             Case "Report4"
-                ' The closing "or servername like 'Error%'" sits outside any parentheses, and SQL
-                ' gives AND priority over OR. Error rows are therefore returned whatever their
-                ' domain, server type or OS type.
+                ' Error rows carry no server type, so "or servername like 'Error%'" is grouped
+                ' with the server type and OS type tests; error rows stay within the chosen domains.
                 SelectClause = " From tblDomainMaster Where DomainName in " & _
                                 "(Select detail1 from tblReportConfig where detail1 is not null)" & _
-                                " And servertype in " & _
+                                " And ((servertype in " & _
                                 "(select detail from tblReportConfig where detail is not null)" & _
                                 " And " & _
-                                " ostype in (select name from tblReportConfig where name is not null)" & _
-                                " or servername like 'Error%'"
+                                " ostype in (select name from tblReportConfig where name is not null))" & _
+                                " or servername like 'Error%')"
             Case "Report5"
                 ' App-server rows are joined to tblDomainMaster on domain and server. Error OS
                 ' rows are kept only inside the chosen domains.
@@ -106,7 +105,7 @@ Partial Public Class Reports
                         ' configured criteria mention users, or several mention groups. For
                         ' example, two configured criteria both containing "User" give only
                         ' "UserName like 'Error:%'".
-                        If InStr(FldStrDetail, SecStr) = 0 Then
+                        If SecStr <> "" And InStr(FldStrDetail, SecStr) = 0 Then
                             FldStrDetail = FldStrDetail & IIf(FldStrDetail = "", SecStr & " like 'Error:%'", " or " & SecStr & " like 'Error:%'")
                         End If
                     End If
@@ -114,8 +113,8 @@ Partial Public Class Reports
                 ' SQL applies AND before OR here, so a row matches by its domain, or by its server
                 ' only when DomainName holds a single space. The same rule applies in every later
                 ' "DomainName in ... or ServerName in ... and DomainName = ' '" test.
-                SelectClause = " From tbluser where (type in (Select name from tblReportConfig where name <> null) or " & _
-                               FldStrDetail & ") And ReportID = 'Report8' And (DomainName in " & _
+                SelectClause = " From tbluser where (type in (Select name from tblReportConfig where name <> null)" & _
+                               IIf(FldStrDetail = "", "", " or " & FldStrDetail) & ") And ReportID = 'Report8' And (DomainName in " & _
                                "(Select detail1 from tblReportConfig where detail1 <> null) or ServerName in " & _
                                "(Select detail1 from tblReportConfig where detail1 <> null)" & _
                                " and DomainName = ' ')"
@@ -130,7 +129,7 @@ Partial Public Class Reports
                         SecStr = SecStr & IIf(SecStr = "", Quotes(Criteria(IncVarCons) & " Info."), "," & Quotes(Criteria(IncVarCons) & " Info."))
                     End If
                 Next
-                FldStrDetail = "(" & SecStr & ")"
+                FldStrDetail = CStr(IIf(SecStr = "", "(Null)", "(" & SecStr & ")"))
                 ' Error rows are kept only when their Type is one of the "Info." values built
                 ' above. Non-error rows need a Type listed in tblReportConfig.name.
                 SelectClause = " From tbluser where (type in (Select name from tblReportConfig where name <> null) or (GroupName like 'Error%' and Type in " & FldStrDetail & ")" & _
