@@ -187,7 +187,11 @@ Partial Public Class Reports
                     ReturnValue = mGlob.GetSQLRecordSet(ConnectionObj, rsShareProp, mGlob.NTFS_AUDITOR & "-" & My.Computer.Name, "Select * from " & tablename(0) & " Where 1=2")
                     If ReturnValue = False Then Exit Sub
                     ReturnValue = mGlob.GetSQLRecordSet(ConnectionObj, rsShareSecurity, mGlob.NTFS_AUDITOR & "-" & My.Computer.Name, "Select * from " & tablename(1) & " Where 1=2")
-                    If ReturnValue = False Then Exit Sub
+                    If ReturnValue = False Then
+                        mGlob.CloseRecordsetEx(rsShareProp)
+                        mGlob.CloseDBConnectionEx(ConnectionObj)
+                        Exit Sub
+                    End If
                     objShared.rsShareProp = rsShareProp
                     objShared.rsShareSecurity = rsShareSecurity
                 ElseIf ADConnectionManager.BackEndDatabase = 0 Then
