@@ -24,7 +24,7 @@ Partial Public Class Reports
             result = result & IIf(result = "", "", " or ") & "(" & columnName & " like " & Quotes("%" & oADORst("folder path").Value & "%") & ")"
             oADORst.MoveNext()
         Loop
-        If Not IsNothing(result) Then
+        If result <> "" Then
             strFolderPath = "(" & result & ")"
         End If
 ExitFunction:
@@ -154,6 +154,9 @@ ErrorHandler:
                         hideIdentical = IIf(oADORst("Hide Identical Permissions").Value = "Y", True, False)
                         If IsSearchReport = True Then
                             includeFiles = IIf(oADORst("Include Files").Value = "Y", True, False)
+                        Else
+                            includeMembership = IIf(oADORst("Include Membership").Value = "Y", True, False)
+                            includeSID = IIf(oADORst("Include SID").Value = "Y", True, False)
                         End If
 
                     End If
