@@ -111,8 +111,12 @@ Public Class Resource
             Select Case Replace(mObj_DataHandler.GStr_Tab, "Resources-", "")
 
                 Case "Folders"
-                    strFolderGroups = " GROUP BY [Share Name], [Folder Path], [Sub-Folders], [Owner], [User Name], [Security], " & _
-                    "[Inherited], [Apply To]"
+                    If ListOption = "Contents" Then
+                        strFolderGroups = " GROUP BY [Folder Name], [Folder Path]"
+                    Else
+                        strFolderGroups = " GROUP BY [Share Name], [Folder Path], [Sub-Folders], [Owner], [User Name], [Security], " & _
+                        "[Inherited], [Apply To]"
+                    End If
 
                 Case "Files"
                     ' Files groups by [SNo] as well, although Fields does not select it, because
@@ -174,7 +178,7 @@ Public Class Resource
                         End If
                     Else
                         If ListOption = "Contents" Then
-                            strTable = " From [" & NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.tblFolders" & " Where [" & NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.tblFolders" & ".[Host Name]=" & Collector.Quotes("\\" + mObj_DataHandler.GStr_Host)
+                            strTable = " From [" & NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolders]" & " Where [" & NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolders]" & ".[Host Name]=" & Collector.Quotes("\\" + mObj_DataHandler.GStr_Host)
                         Else
                             strTable = " From [" & NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolders]," & "[" & NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolderSecurity]" & " Where [" & NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolders].[Host Name]=" & Collector.Quotes("\\" & mObj_DataHandler.GStr_Host) & " And [" & NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolders].[Host Name] =[" & NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolderSecurity].[Host Name] And [Sub-Folders]= [SecFolderName] And [Folder Path]=[SecFolderPath] And [Share Name]=[SecShareName]"
                         End If
@@ -531,16 +535,22 @@ Public Class Resource
                 Else
                     Exit Function
                 End If
+            Else
+                Exit Function
             End If
         ElseIf AStr_Status = "Canceled" Then
-            Result = MsgBox("The previous data collection was canceled." & vbCrLf & "Do you want to refresh data ?", MsgBoxStyle.YesNoCancel + MsgBoxStyle.Question, mVariables.GStr_MsgCap)
-            If Result = MsgBoxResult.Cancel Then
-                Collect = False
+            If mObj_DataHandler.GStr_Interactive = "Y" Then
+                Result = MsgBox("The previous data collection was canceled." & vbCrLf & "Do you want to refresh data ?", MsgBoxStyle.YesNoCancel + MsgBoxStyle.Question, mVariables.GStr_MsgCap)
+                If Result = MsgBoxResult.Cancel Then
+                    Collect = False
+                    Exit Function
+                ElseIf Result = MsgBoxResult.No Then
+                    Exit Function
+                ElseIf Result = MsgBoxResult.Yes Then
+                    GoTo BeginCollection
+                End If
+            Else
                 Exit Function
-            ElseIf Result = MsgBoxResult.No Then
-                Exit Function
-            ElseIf Result = MsgBoxResult.Yes Then
-                GoTo BeginCollection
             End If
         End If
         ' Any other status, such as "Not Collected", collects straight away without purging,
@@ -735,6 +745,13 @@ BeginCollection2:
         ' HideIdenticalPermissions must be set before this call. The helper receives them exactly
         ' as stored.
         LVar_Resp.GetFolderDetails(ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), ListOfShares, ListOption, ListWhat, Enumerate, SubFolderLevel, HideIdenticalPermissions, ObjDataHandler.DbName("."))
+        If ADConnectionManager.BackEndDatabase = 1 Then
+            mGlob.CloseRecordsetEx(lrsSQLConnct)
+            mGlob.CloseRecordsetEx(lrsSQLConSec)
+            mGlob.CloseRecordsetEx(lrsStatus)
+            mGlob.CloseRecordsetEx(lrsErrorInfo)
+            mGlob.CloseDBConnectionEx(lrsresources)
+        End If
         LVar_Resp = Nothing
 
         AStr_Status = NTFSAuditorManager.ReportStatus.GetReportStatusWithTableName("\\" & ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), strReportName, boolInteractive, ObjDataHandler.Gstr_TableTimeStamp & "tblError", ObjDataHandler.Gstr_TableTimeStamp & "tblStatus", ReportGeneratedDate)
@@ -835,6 +852,13 @@ BeginCollection2:
         ' File collection takes neither ListOption nor ListWhat; only the share list, depth and
         ' permission options are passed on.
         LVar_Resp.GetFileDetails(ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), ListOfShares, Enumerate, SubFolderLevel, HideIdenticalPermissions, ObjDataHandler.DbName("."))
+        If ADConnectionManager.BackEndDatabase = 1 Then
+            mGlob.CloseRecordsetEx(lrsSQLConnct)
+            mGlob.CloseRecordsetEx(lrsSQLConSec)
+            mGlob.CloseRecordsetEx(lrsStatus)
+            mGlob.CloseRecordsetEx(lrsErrorInfo)
+            mGlob.CloseDBConnectionEx(lrsresources)
+        End If
         LVar_Resp = Nothing
 
         AStr_Status = NTFSAuditorManager.ReportStatus.GetReportStatusWithTableName("\\" & ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), strReportName, boolInteractive, mObj_DataHandler.Gstr_TableTimeStamp & "tblError", mObj_DataHandler.Gstr_TableTimeStamp & "tblStatus", ReportGenerated)
