@@ -45,6 +45,13 @@ Partial Public Class PermissionManager
                 ErrorDescription.Add(Err.Description)
             End If
             mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "ZapDataTable")
+            If GobjConn IsNot Nothing Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    mGlob.CloseConnection(GobjConn)
+                Else
+                    mGlob.CloseDBConnectionEx(GobjConn)
+                End If
+            End If
         End Try
     End Sub
 
@@ -297,7 +304,7 @@ Partial Public Class PermissionManager
             If Not ErrorDescription.Contains(Err.Description) Then
                 ErrorDescription.Add(Err.Description)
             End If
-            WriteToLog(Err.Number, Err.Description, "checkInheritanceandApply", "DataCom-Permission Manager")
+            WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "checkInheritanceandApply")
         End Try
     End Sub
     'Private Sub used to check for the inheritance availability and apply if available in the main path
@@ -469,7 +476,7 @@ ErrorHandler:
             If Not ErrorDescription.Contains(Err.Description) Then
                 ErrorDescription.Add(Err.Description)
             End If
-            WriteToLog(Err.Number, Err.Description, "RemoveAdvancedEmptyRightsAccountfromFile", "DataCom-Permission Manager")
+            WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveAdvancedEmptyRightsAccountfromFile")
         End Try
     End Sub
 
