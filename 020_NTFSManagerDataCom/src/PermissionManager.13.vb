@@ -117,9 +117,9 @@ Partial Public Class PermissionManager
             ElseIf ApplySubDirs Then
                 TraverseSharetoReplaceModifierAccount(ReplaceSid, SharedFolder)
             End If
-            ' When a level option or leaf nodes is chosen, that routine handles sub-files through
-            ' ApplySubFiles, so they are not processed a second time here.
-            If ApplySubFiles And Not ApplyafterNlevel And Not ApplyUptoNlevel And Not ApplyonNlevel And Not ApplyLeafNodes Then
+            ' When sub-folders and a level option or leaf nodes are chosen, that routine handles
+            ' sub-files through ApplySubFiles, so they are not processed a second time here.
+            If ApplySubFiles And (Not ApplySubDirs Or (Not ApplyafterNlevel And Not ApplyUptoNlevel And Not ApplyonNlevel And Not ApplyLeafNodes)) Then
                 TraverseFilestoReplaceModifierAccount(ReplaceSid, SharedFolder)
             End If
             ' The selected folder itself is replaced last, after any sub-folders and files.
