@@ -31,7 +31,7 @@ Partial Public Class PermissionManager
             If mGlob.shareEnum.Shares(sharesIndex).Isinherited = False Then
                 selectedSid = mGlob.shareEnum.Shares(sharesIndex).Sidvalue.ToString
                 ' Entries whose Permissions equal one of these three values take the second
-                ' branch. On a folder both branches run the same steps.
+                ' branch, which removes every rule of this access type for the old SID.
                 If Not (mGlob.shareEnum.Shares(sharesIndex).Permissions = &HA0000000 Or mGlob.shareEnum.Shares(sharesIndex).Permissions = &HE0010000 Or mGlob.shareEnum.Shares(sharesIndex).Permissions = &H10000000) Then
                     ' The rule copies the entry's own rights, inheritance, propagation and access
                     ' type, because RemoveAccessRuleSpecific only drops an entry that matches on
@@ -52,7 +52,7 @@ Partial Public Class PermissionManager
 
                     Dim newAllowRule As New System.Security.AccessControl.FileSystemAccessRule(New SecurityIdentifier(selectedSid), mGlob.shareEnum.Shares(sharesIndex).Permissions, mGlob.shareEnum.Shares(sharesIndex).inheritanceflag, mGlob.shareEnum.Shares(sharesIndex).Propagationflag, mGlob.shareEnum.Shares(sharesIndex).AccessType)
 
-                    DirSd.RemoveAccessRuleSpecific(newAllowRule)
+                    DirSd.RemoveAccessRuleAll(newAllowRule)
                     drinfo.SetAccessControl(DirSd)
                     Dim newAllowRule2 As New System.Security.AccessControl.FileSystemAccessRule(New SecurityIdentifier(selectedSecuritySid.ToString), mGlob.shareEnum.Shares(sharesIndex).Permissions, mGlob.shareEnum.Shares(sharesIndex).inheritanceflag, mGlob.shareEnum.Shares(sharesIndex).Propagationflag, mGlob.shareEnum.Shares(sharesIndex).AccessType)
                     ' now add the group and give it rights:
