@@ -150,7 +150,7 @@ Partial Public Class PermissionManager
             If (Not ErrorDescription.Contains(Err.Description)) Then
                 ErrorDescription.Add(Err.Description)
             End If
-            WriteToLog(Err.Number, Err.Description, "UpdateBasicAllowpermissionforDir", "DataCom-Permission Manager")
+            WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "UpdateBasicAllowpermissionforDir")
         End Try
 
     End Sub
@@ -178,7 +178,7 @@ Partial Public Class PermissionManager
             If (Not ErrorDescription.Contains(Err.Description)) Then
                 ErrorDescription.Add(Err.Description)
             End If
-            WriteToLog(Err.Number, Err.Description, "UpdateBasicAllowpermissionforFile", "DataCom-Permission Manager")
+            WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "UpdateBasicAllowpermissionforFile")
         End Try
     End Sub
     Private Sub UpdateBasicDenypermissionforDir(ByVal SharepathwithSelecteddirectory As String)
@@ -205,7 +205,7 @@ Partial Public Class PermissionManager
             If (Not ErrorDescription.Contains(Err.Description)) Then
                 ErrorDescription.Add(Err.Description)
             End If
-            WriteToLog(Err.Number, Err.Description, "UpdateBasicDenypermissionforDir", "DataCom-Permission Manager")
+            WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "UpdateBasicDenypermissionforDir")
         End Try
     End Sub
     Private Sub UpdateBasicDenypermissionforFile(ByVal SharepathwithSelectedfile As String)
@@ -233,7 +233,7 @@ Partial Public Class PermissionManager
             If (Not ErrorDescription.Contains(Err.Description)) Then
                 ErrorDescription.Add(Err.Description)
             End If
-            WriteToLog(Err.Number, Err.Description, "UpdateBasicDenypermissionforFile", "DataCom-Permission Manager")
+            WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "UpdateBasicDenypermissionforFile")
         End Try
     End Sub
 #End Region
@@ -385,8 +385,12 @@ Partial Public Class PermissionManager
                 End If
             Next
         Catch ex As Exception
-            ' An exception here is only logged: IsErrorFreeStatus and ErrorDescription stay
-            ' unchanged, and the remaining paths are not visited.
+            ' An exception here is logged and recorded as an error, and the remaining paths are
+            ' not visited.
+            IsErrorFreeStatus = False
+            If (Not ErrorDescription.Contains(Err.Description)) Then
+                ErrorDescription.Add(Err.Description)
+            End If
             WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "collectShareDescendentDetails")
         End Try
     End Sub
@@ -409,16 +413,18 @@ Partial Public Class PermissionManager
                 ' without an entry.
                 If (Not File.Exists(Folderpath)) Then
                     IsErrorFreeStatus = False
-                    If (Not ErrorDescription.Contains(m_SharedFolder & " not found")) Then
-                        ErrorDescription.Add(m_SharedFolder & " not found")
+                    If (Not ErrorDescription.Contains(Folderpath & " not found")) Then
+                        ErrorDescription.Add(Folderpath & " not found")
                     End If
-                    WriteToLog(Err.Number, m_SharedFolder & " not found", "DataCom-Permission Manager", "CollectFolderDescendantDetails")
+                    WriteToLog(Err.Number, Folderpath & " not found", "DataCom-Permission Manager", "CollectFolderDescendantDetails")
                 End If
             End If
 
         Catch ex As Exception
-            ' As in collectShareDescendentDetails, an exception is only logged and does not change
-            ' IsErrorFreeStatus.
+            IsErrorFreeStatus = False
+            If (Not ErrorDescription.Contains(Err.Description)) Then
+                ErrorDescription.Add(Err.Description)
+            End If
             WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "CollectFolderDescendantDetails")
         End Try
     End Sub
@@ -478,10 +484,10 @@ Partial Public Class PermissionManager
             ' An exception that escapes a handler ends the loop, so later paths get no
             ' permissions.
             IsErrorFreeStatus = False
-            If (Not ErrorDescription.Contains(m_SharedFolder & " not found")) Then
-                ErrorDescription.Add(m_SharedFolder & " not found")
+            If (Not ErrorDescription.Contains(m_SharePath & ": " & Err.Description)) Then
+                ErrorDescription.Add(m_SharePath & ": " & Err.Description)
             End If
-            WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "ApplyPermissiontoshare")
+            WriteToLog(Err.Number, m_SharePath & ": " & Err.Description, "DataCom-Permission Manager", "ApplyPermissiontoshare")
         End Try
     End Sub
 #End Region
