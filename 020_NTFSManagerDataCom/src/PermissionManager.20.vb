@@ -70,8 +70,9 @@ Partial Public Class PermissionManager
         Dim sb As New System.Text.StringBuilder
         Dim cmd As String
         Dim scriptText As String = String.Empty
+        Dim _rs1 As Runspace = Nothing
         Try
-            Dim _rs1 As Runspace = RunspaceFactory.CreateRunspace()
+            _rs1 = RunspaceFactory.CreateRunspace()
             _rs1.Open()
             ' Values are passed as runspace variables, not pasted into the script text, so quotes,
             ' spaces or $ in a path need no escaping.
@@ -122,6 +123,10 @@ Partial Public Class PermissionManager
                 End If
             End If
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "APPlyCAP")
+        Finally
+            If _rs1 IsNot Nothing Then
+                _rs1.Dispose()
+            End If
         End Try
         ' Returns the pipeline's text output, or an empty string when the script failed before
         ' producing any.
@@ -137,8 +142,9 @@ Partial Public Class PermissionManager
         Dim sb As New System.Text.StringBuilder
         Dim cmd As String
         Dim scriptText As String = String.Empty
+        Dim _rs1 As Runspace = Nothing
         Try
-            Dim _rs1 As Runspace = RunspaceFactory.CreateRunspace()
+            _rs1 = RunspaceFactory.CreateRunspace()
             _rs1.Open()
             _rs1.SessionStateProxy.SetVariable("folderPath", foldername)
             Dim pipeLine1 As Pipeline = _rs1.CreatePipeline()
@@ -171,6 +177,10 @@ Partial Public Class PermissionManager
                 End If
             End If
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "Revoke CAP")
+        Finally
+            If _rs1 IsNot Nothing Then
+                _rs1.Dispose()
+            End If
         End Try
         cmd = sb.ToString()
         Return cmd
