@@ -96,6 +96,9 @@ Partial Public Class PermissionManager
             ' trust must read Outbound from there. Outbound or any other direction gives False.
             If trust.TrustDirection = TrustDirection.Bidirectional Then
                 'Make trust query from Target domaibn into Search Base domain
+                strUserName = String.Empty
+                strPassword = String.Empty
+                ctx = Nothing
                 NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetUserNamePasswordForDomain(ShareDomain, strUserName, strPassword)
                 OpenContext(DirectoryContextType.DirectoryServer, ShareDC, strUserName, strPassword, ctx)
                 Dim domainUsrNC As Domain = Domain.GetDomain(ctx)
