@@ -550,10 +550,10 @@ Partial Public Class PermissionManager
                 objDirectorySecurity = System.IO.Directory.GetAccessControl(Directorypath, System.Security.AccessControl.AccessControlSections.Access)
                 For Each TargetADObjectAces In objDirectorySecurity.GetAccessRules(True, False, GetType(SecurityIdentifier))
                     ' A rule trimmed above may be left holding only Synchronize. This pass
-                    ' removes any explicit rule with exactly that right, for every identity,
-                    ' not only orphaned ones. It runs only when Allow rules may have been
+                    ' removes any explicit rule of an orphaned SID with exactly that right.
+                    ' It runs only when Allow rules may have been
                     ' trimmed.
-                    If Not TargetADObjectAces.IsInherited And TargetADObjectAces.FileSystemRights = FileSystemRights.Synchronize Then
+                    If Not TargetADObjectAces.IsInherited And OrphanedSID.Contains(TargetADObjectAces.IdentityReference.ToString) And TargetADObjectAces.FileSystemRights = FileSystemRights.Synchronize Then
                         objRevokeAce = New FileSystemAccessRule(TargetADObjectAces.IdentityReference, TargetADObjectAces.FileSystemRights, TargetADObjectAces.InheritanceFlags, TargetADObjectAces.PropagationFlags, TargetADObjectAces.AccessControlType)
                         objDirectorySecurity.RemoveAccessRuleAll(objRevokeAce)
                         applypermission = True
